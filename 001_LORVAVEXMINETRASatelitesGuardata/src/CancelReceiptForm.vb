@@ -1,0 +1,74 @@
+Imports System.IO
+Imports System.Xml
+Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+
+Public Class CancelReceiptForm
+
+#Region "Properties"
+    Private mgMaestraInfo As CLS_gMaestraInfo
+#End Region
+
+#Region "Metodos Publicos"
+
+    Public Function GetMaestraInfo() As CLS_gMaestraInfo
+        Return Me.mgMaestraInfo
+    End Function
+
+    Public Sub SetMaestraInfo(ByVal aMaestraInfo As CLS_gMaestraInfo)
+        Me.mgMaestraInfo = aMaestraInfo
+    End Sub
+
+#End Region
+
+
+    Private Sub Form_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Try
+            Me.FormNameBarStaticItem.Caption = Me.Name
+            Me.MostrarAcuseCancelado()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Name, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
+    End Sub
+
+
+#Region "Metodos Privados"
+
+    Private Sub MostrarAcuseCancelado()
+
+        Dim stylesheet As XmlDocument
+
+        Try
+            stylesheet = New XmlDocument
+            Dim filePath As String = String.Empty
+            ' SetMaestraInfo must be called before the form loads. Trim matters because whitespace
+            ' before an XML declaration makes LoadXml throw.
+            stylesheet.LoadXml(Me.mgMaestraInfo.AcuseCancelado.Trim)
+
+            'Valido si el directorio existe
+            If (Not System.IO.Directory.Exists(LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory)) Then
+                System.IO.Directory.CreateDirectory(LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory)
+            End If
+
+            ' Series and number are joined with no separator: series "A", number 123 gives
+            ' "A123.html". The same invoice always overwrites the same file.
+            Dim file2 As String = System.IO.Path.Combine(LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory, String.Format("{0}{1}.html", Me.GetMaestraInfo().Serie, Me.GetMaestraInfo().Folio))
+            filePath = file2
+            stylesheet.Save(filePath)
+            Me.ReceiptBrowser.Navigate(filePath)
+
+            Try
+                ' Delete errors are ignored so cleanup never stops the acknowledgment from
+                ' showing.
+                File.Delete(filePath)
+            Catch
+            End Try
+        Catch ex As Exception
+            ' Only the message survives, and Form_Load shows it.
+            Throw New Exception(ex.Message)
+        End Try
+
+    End Sub
+#End Region
+
+
+End Class

@@ -1,0 +1,82 @@
+Imports DevExpress.XtraBars
+Imports System.Windows.Forms
+
+Namespace Forms
+''' <summary>
+''' Shows the cancellation acknowledgement XML of gMaestraInfo. Set that property before the form
+''' loads.
+''' </summary>
+Public Class CancelledAckViewForm
+    Inherits WinForms.eBookGeneralRibbonForm
+
+#Region " Propiedades privadas "
+    Dim m_gMaestraInfo As Core.EntityObjects.CLS_gMaestraInfo
+
+#End Region
+
+#Region " Propiedades "
+    Public Property gMaestraInfo() As Core.EntityObjects.CLS_gMaestraInfo
+        Get
+            Return Me.m_gMaestraInfo
+        End Get
+        Set(ByVal value As Core.EntityObjects.CLS_gMaestraInfo)
+            Me.m_gMaestraInfo = value
+        End Set
+    End Property
+#End Region
+
+#Region " Funciones / Procedimientos Privados "
+    ''' <summary>
+    ''' Any failure in StartXMLView ends up here and is shown only as a message, with the browser
+    ''' left empty.
+    ''' </summary>
+    Private Sub CancelledAckViewForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Try
+            FormNameBarStaticItem.Caption = Name
+
+            StartXMLView()
+
+        Catch ex As Exception
+            MessageBox.Show(ex.Message,
+                            "Información",
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Information)
+        End Try
+    End Sub
+
+    Private Sub StartXMLView()
+        Try
+            Dim DocumentXML As New Xml.XmlDocument
+            Dim FileName As String = String.Empty
+
+            ' Trim lets content with surrounding whitespace parse. An empty string throws.
+            DocumentXML.LoadXml(Me.m_gMaestraInfo.AcuseCancelado.Trim)
+
+            If Not IO.Directory.Exists(Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory) Then
+                IO.Directory.CreateDirectory(Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory)
+            End If
+
+            ' The "AC_" prefix keeps this file apart from the invoice file of the same Serie and
+            ' Folio, for example "AC_A123.xml".
+            FileName = String.Format("AC_{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio)
+            FileName = IO.Path.Combine(Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory, FileName)
+
+            DocumentXML.Save(FileName)
+
+            WebBrowser1.Navigate(FileName)
+
+            Try
+                IO.File.Delete(FileName)
+            Catch ex As Exception
+                'Error silencioso
+            End Try
+
+        Catch ex As Exception
+            Throw New Exception(ex.Message)
+        End Try
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,72 @@
+using CONSOFT.Comun.Logic;
+using LORVAVEX.MINETRA.WinForms;
+using Procnasa.Logic;
+using Autofact;
+using System.Data.Common;
+using System.Windows.Forms;
+using ExceedOne.WinForms;
+using LORVAVEX.ICONFIG.Logic;
+using LORVAVEX.MINETRA.WinForms.BaseStyles;
+using DevExpress.XtraTab;
+using DevExpress.XtraLayout;
+using DevExpress.XtraLayout.Utils;
+using Guardata.Acceso;
+using LORVAVEX.MINETRA.WinForms.Controles;
+using LORVAVEX.MINETRA.Conceptos;
+using LORVAVEX.MINETRA.WinForms.Grids;
+using System.Net.Mail;
+using DevExpress.XtraGrid.Columns;
+using DevExpress.XtraGrid.Views.Layout;
+using DevExpress.Data.Filtering;
+using DevExpress.XtraEditors;
+using System.Web.Services.Protocols;
+using System.ServiceModel;
+using DevExpress.XtraEditors.DXErrorProvider;
+using Consoft;
+using LORVAVEX.MINETRA.WinForms.Busquedas;
+using DevExpress.XtraGrid.Views.Grid;
+using DevExpress.XtraGrid.Views.BandedGrid;
+using LORVAVEX.MINETRA.Logic;
+using System.Security.Cryptography;
+using System.Web.UI.WebControls;
+
+namespace AuditaNET.Forms.Articulo69
+{
+    public partial class xANP200211 : eBookGeneralRibbonForm
+    {
+        #region "Constants"
+
+        /// <summary>
+        /// No is 0, so a default AutoStart means the check waits to be started by hand.
+        /// </summary>
+        public enum AutoStart
+        {
+            Yes = 1,
+            No = 0,
+        }
+        #endregion
+        #region "Enumerables"
+        /// <summary>
+        /// Values are explicit, so an integer cast keeps each list type's number even if members
+        /// are reordered.
+        /// </summary>
+        public enum ArticleType
+        {
+            Articulo69 = 0,
+            Articulo69B = 1
+        }
+
+        /// <summary>
+        /// Selects whose taxpayer IDs are checked against the lists. All is 0, so it is the value
+        /// an unset or default OriginType takes, meaning suppliers and clients together.
+        /// </summary>
+        public enum OriginType
+        {
+            All = 0,
+            Suppliers = 1,
+            Clients = 2
+        }
+
+        #endregion
+    }
+}

@@ -1,0 +1,971 @@
+namespace AuditaNET.Forms.SATProcess
+{
+    partial class xANC610013
+    {
+        private System.ComponentModel.IContainer components = null;
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && (components != null))
+            {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
+        #region Windows Form Designer generated code
+
+        private void InitializeComponent()
+        {
+            System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(xANC610013));
+            DevExpress.Utils.SuperToolTip superToolTip1 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem1 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem1 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem1 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem2 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip2 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem3 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem2 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem2 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem4 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip3 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem5 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem3 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem3 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem6 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip4 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem7 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem4 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem4 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem8 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip5 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem9 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem5 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem5 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem10 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip6 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem11 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem6 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem6 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem12 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip7 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem13 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem7 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem7 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem14 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip8 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem15 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem8 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem8 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem16 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.SuperToolTip superToolTip9 = new DevExpress.Utils.SuperToolTip();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem17 = new DevExpress.Utils.ToolTipTitleItem();
+            DevExpress.Utils.ToolTipItem toolTipItem9 = new DevExpress.Utils.ToolTipItem();
+            DevExpress.Utils.ToolTipSeparatorItem toolTipSeparatorItem9 = new DevExpress.Utils.ToolTipSeparatorItem();
+            DevExpress.Utils.ToolTipTitleItem toolTipTitleItem18 = new DevExpress.Utils.ToolTipTitleItem();
+            this.panelControl1 = new DevExpress.XtraEditors.PanelControl();
+            this.panelControl7 = new DevExpress.XtraEditors.PanelControl();
+            this.layoutControl1 = new DevExpress.XtraLayout.LayoutControl();
+            this.ParamsNavigationPane = new DevExpress.XtraBars.Navigation.NavigationPane();
+            this.navigationPage1 = new DevExpress.XtraBars.Navigation.NavigationPage();
+            this.groupControl4 = new DevExpress.XtraEditors.GroupControl();
+            this.labelControl6 = new DevExpress.XtraEditors.LabelControl();
+            this.labelControl7 = new DevExpress.XtraEditors.LabelControl();
+            this.labelControl8 = new DevExpress.XtraEditors.LabelControl();
+            this.SegundoFinalSpinEdit = new DevExpress.XtraEditors.SpinEdit();
+            this.MinutoFinalSpinEdit = new DevExpress.XtraEditors.SpinEdit();
+            this.HoraFinalSpinEdit = new DevExpress.XtraEditors.SpinEdit();
+            this.labelControl5 = new DevExpress.XtraEditors.LabelControl();
+            this.labelControl4 = new DevExpress.XtraEditors.LabelControl();
+            this.labelControl3 = new DevExpress.XtraEditors.LabelControl();
+            this.SegundoInicialSpinEdit = new DevExpress.XtraEditors.SpinEdit();
+            this.MinutoInicialSpinEdit = new DevExpress.XtraEditors.SpinEdit();
+            this.labelControl2 = new DevExpress.XtraEditors.LabelControl();
+            this.labelControl1 = new DevExpress.XtraEditors.LabelControl();
+            this.InitialDateEdit = new DevExpress.XtraEditors.DateEdit();
+            this.FinalDateEdit = new DevExpress.XtraEditors.DateEdit();
+            this.HoraInicialSpinEdit = new DevExpress.XtraEditors.SpinEdit();
+            this.groupControl3 = new DevExpress.XtraEditors.GroupControl();
+            this.InvoicesCheckEdit = new DevExpress.XtraEditors.CheckEdit();
+            this.ReceivedCheckEdit = new DevExpress.XtraEditors.CheckEdit();
+            this.ProgresoGroupControl = new DevExpress.XtraEditors.GroupControl();
+            this.TotalLabelControl = new DevExpress.XtraEditors.LabelControl();
+            this.ReceivedLabelControl = new DevExpress.XtraEditors.LabelControl();
+            this.InvoicesLabelControl = new DevExpress.XtraEditors.LabelControl();
+            this.ImportLabelControl = new DevExpress.XtraEditors.LabelControl();
+            this.BusquedaLabelControl = new DevExpress.XtraEditors.LabelControl();
+            this.GralProgressBarControl = new DevExpress.XtraEditors.ProgressBarControl();
+            this.BusqProgressBarControl = new DevExpress.XtraEditors.ProgressBarControl();
+            this.DirectoriobuttonEdit = new DevExpress.XtraEditors.ButtonEdit();
+            this.layoutControlGroup1 = new DevExpress.XtraLayout.LayoutControlGroup();
+            this.layoutControlItem3 = new DevExpress.XtraLayout.LayoutControlItem();
+            this.layoutControlItem4 = new DevExpress.XtraLayout.LayoutControlItem();
+            this.layoutControlItem1 = new DevExpress.XtraLayout.LayoutControlItem();
+            this.panelControl6 = new DevExpress.XtraEditors.PanelControl();
+            this.CompanyLabelControl = new DevExpress.XtraEditors.LabelControl();
+            this.ribbonPage1 = new DevExpress.XtraBars.Ribbon.RibbonPage();
+            this.ribbonPageGroup1 = new DevExpress.XtraBars.Ribbon.RibbonPageGroup();
+            this.startbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.SubmitBarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.ActualizarbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.CantidadesbarSubItem = new DevExpress.XtraBars.BarSubItem();
+            this.barButtonItem2 = new DevExpress.XtraBars.BarButtonItem();
+            this.ConsultadasEbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.ConsultadasRbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.OptionsRibbonPage = new DevExpress.XtraBars.Ribbon.RibbonPage();
+            this.GeneralRibbonPageGroup = new DevExpress.XtraBars.Ribbon.RibbonPageGroup();
+            this.openFileDialog1 = new System.Windows.Forms.OpenFileDialog();
+            ((System.ComponentModel.ISupportInitialize)(this.RibbonControl)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ClientPanel)).BeginInit();
+            this.ClientPanel.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.GeneralSmallImageCollection)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.RepositoryItemProgressBar1)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl1)).BeginInit();
+            this.panelControl1.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl7)).BeginInit();
+            this.panelControl7.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControl1)).BeginInit();
+            this.layoutControl1.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.ParamsNavigationPane)).BeginInit();
+            this.ParamsNavigationPane.SuspendLayout();
+            this.navigationPage1.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.groupControl4)).BeginInit();
+            this.groupControl4.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.SegundoFinalSpinEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.MinutoFinalSpinEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.HoraFinalSpinEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.SegundoInicialSpinEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.MinutoInicialSpinEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.InitialDateEdit.Properties.CalendarTimeProperties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.InitialDateEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.FinalDateEdit.Properties.CalendarTimeProperties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.FinalDateEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.HoraInicialSpinEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.groupControl3)).BeginInit();
+            this.groupControl3.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.InvoicesCheckEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ReceivedCheckEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ProgresoGroupControl)).BeginInit();
+            this.ProgresoGroupControl.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.GralProgressBarControl.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.BusqProgressBarControl.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.DirectoriobuttonEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlGroup1)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlItem3)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlItem4)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlItem1)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl6)).BeginInit();
+            this.panelControl6.SuspendLayout();
+            this.SuspendLayout();
+            // 
+            // RibbonControl
+            // 
+            this.RibbonControl.ApplicationButtonImageOptions.Image = ((System.Drawing.Image)(resources.GetObject("RibbonControl.ApplicationButtonImageOptions.Image")));
+            this.RibbonControl.ExpandCollapseItem.Id = 0;
+            this.RibbonControl.Items.AddRange(new DevExpress.XtraBars.BarItem[] {
+            this.startbarButtonItem,
+            this.SubmitBarButtonItem,
+            this.ActualizarbarButtonItem,
+            this.CantidadesbarSubItem,
+            this.ConsultadasEbarButtonItem,
+            this.barButtonItem2,
+            this.ConsultadasRbarButtonItem});
+            this.RibbonControl.MaxItemId = 15;
+            this.RibbonControl.Pages.AddRange(new DevExpress.XtraBars.Ribbon.RibbonPage[] {
+            this.ribbonPage1,
+            this.OptionsRibbonPage});
+            this.RibbonControl.SearchEditItem.Alignment = DevExpress.XtraBars.BarItemLinkAlignment.Right;
+            this.RibbonControl.SearchEditItem.EditWidth = 150;
+            this.RibbonControl.SearchEditItem.Id = -5000;
+            this.RibbonControl.SearchEditItem.ImageOptions.AllowGlyphSkinning = DevExpress.Utils.DefaultBoolean.True;
+            this.RibbonControl.Size = new System.Drawing.Size(790, 130);
+            this.RibbonControl.Toolbar.ShowCustomizeItem = false;
+            this.RibbonControl.Click += new System.EventHandler(this.RibbonControl_Click);
+            // 
+            // ClientPanel
+            // 
+            this.ClientPanel.Controls.Add(this.panelControl1);
+            this.ClientPanel.Location = new System.Drawing.Point(0, 130);
+            this.ClientPanel.Size = new System.Drawing.Size(790, 469);
+            // 
+            // GeneralSmallImageCollection
+            // 
+            this.GeneralSmallImageCollection.ImageStream = ((DevExpress.Utils.ImageCollectionStreamer)(resources.GetObject("GeneralSmallImageCollection.ImageStream")));
+            // 
+            // panelControl1
+            // 
+            this.panelControl1.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder;
+            this.panelControl1.Controls.Add(this.panelControl7);
+            this.panelControl1.Controls.Add(this.panelControl6);
+            this.panelControl1.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.panelControl1.Location = new System.Drawing.Point(0, 0);
+            this.panelControl1.Name = "panelControl1";
+            this.panelControl1.Size = new System.Drawing.Size(790, 469);
+            this.panelControl1.TabIndex = 1;
+            // 
+            // panelControl7
+            // 
+            this.panelControl7.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder;
+            this.panelControl7.Controls.Add(this.layoutControl1);
+            this.panelControl7.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.panelControl7.Location = new System.Drawing.Point(0, 24);
+            this.panelControl7.Name = "panelControl7";
+            this.panelControl7.Size = new System.Drawing.Size(790, 445);
+            this.panelControl7.TabIndex = 1;
+            // 
+            // layoutControl1
+            // 
+            this.layoutControl1.Controls.Add(this.ParamsNavigationPane);
+            this.layoutControl1.Controls.Add(this.ProgresoGroupControl);
+            this.layoutControl1.Controls.Add(this.DirectoriobuttonEdit);
+            this.layoutControl1.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.layoutControl1.Location = new System.Drawing.Point(0, 0);
+            this.layoutControl1.Name = "layoutControl1";
+            this.layoutControl1.OptionsCustomizationForm.DesignTimeCustomizationFormPositionAndSize = new System.Drawing.Rectangle(1008, 203, 250, 350);
+            this.layoutControl1.OptionsFocus.EnableAutoTabOrder = false;
+            this.layoutControl1.OptionsView.UseDefaultDragAndDropRendering = false;
+            this.layoutControl1.Root = this.layoutControlGroup1;
+            this.layoutControl1.Size = new System.Drawing.Size(790, 445);
+            this.layoutControl1.TabIndex = 0;
+            this.layoutControl1.Text = "layoutControl1";
+            // 
+            // ParamsNavigationPane
+            // 
+            this.ParamsNavigationPane.Controls.Add(this.navigationPage1);
+            this.ParamsNavigationPane.Location = new System.Drawing.Point(12, 12);
+            this.ParamsNavigationPane.Name = "ParamsNavigationPane";
+            this.ParamsNavigationPane.Pages.AddRange(new DevExpress.XtraBars.Navigation.NavigationPageBase[] {
+            this.navigationPage1});
+            this.ParamsNavigationPane.RegularSize = new System.Drawing.Size(766, 214);
+            this.ParamsNavigationPane.SelectedPage = this.navigationPage1;
+            this.ParamsNavigationPane.Size = new System.Drawing.Size(766, 214);
+            this.ParamsNavigationPane.TabIndex = 9;
+            this.ParamsNavigationPane.Text = "navigationPane1";
+            this.ParamsNavigationPane.Visible = false;
+            // 
+            // navigationPage1
+            // 
+            this.navigationPage1.Caption = "Básico";
+            this.navigationPage1.Controls.Add(this.groupControl4);
+            this.navigationPage1.Controls.Add(this.groupControl3);
+            this.navigationPage1.Name = "navigationPage1";
+            this.navigationPage1.Size = new System.Drawing.Size(702, 154);
+            toolTipTitleItem1.Text = "Básico";
+            toolTipItem1.LeftIndent = 6;
+            toolTipItem1.Text = "Parámetros para la búsqueda de comprobantes.";
+            toolTipTitleItem2.LeftIndent = 6;
+            toolTipTitleItem2.Text = "RalleNia";
+            superToolTip1.Items.Add(toolTipTitleItem1);
+            superToolTip1.Items.Add(toolTipItem1);
+            superToolTip1.Items.Add(toolTipSeparatorItem1);
+            superToolTip1.Items.Add(toolTipTitleItem2);
+            this.navigationPage1.SuperTip = superToolTip1;
+            // 
+            // groupControl4
+            // 
+            this.groupControl4.Controls.Add(this.labelControl6);
+            this.groupControl4.Controls.Add(this.labelControl7);
+            this.groupControl4.Controls.Add(this.labelControl8);
+            this.groupControl4.Controls.Add(this.SegundoFinalSpinEdit);
+            this.groupControl4.Controls.Add(this.MinutoFinalSpinEdit);
+            this.groupControl4.Controls.Add(this.HoraFinalSpinEdit);
+            this.groupControl4.Controls.Add(this.labelControl5);
+            this.groupControl4.Controls.Add(this.labelControl4);
+            this.groupControl4.Controls.Add(this.labelControl3);
+            this.groupControl4.Controls.Add(this.SegundoInicialSpinEdit);
+            this.groupControl4.Controls.Add(this.MinutoInicialSpinEdit);
+            this.groupControl4.Controls.Add(this.labelControl2);
+            this.groupControl4.Controls.Add(this.labelControl1);
+            this.groupControl4.Controls.Add(this.InitialDateEdit);
+            this.groupControl4.Controls.Add(this.FinalDateEdit);
+            this.groupControl4.Controls.Add(this.HoraInicialSpinEdit);
+            this.groupControl4.Location = new System.Drawing.Point(337, 3);
+            this.groupControl4.Name = "groupControl4";
+            this.groupControl4.Size = new System.Drawing.Size(328, 128);
+            this.groupControl4.TabIndex = 1;
+            this.groupControl4.Text = "Período";
+            this.groupControl4.Visible = false;
+            // 
+            // labelControl6
+            // 
+            this.labelControl6.Location = new System.Drawing.Point(206, 105);
+            this.labelControl6.Name = "labelControl6";
+            this.labelControl6.Size = new System.Drawing.Size(18, 13);
+            this.labelControl6.TabIndex = 16;
+            this.labelControl6.Text = "Seg";
+            // 
+            // labelControl7
+            // 
+            this.labelControl7.Location = new System.Drawing.Point(133, 103);
+            this.labelControl7.Name = "labelControl7";
+            this.labelControl7.Size = new System.Drawing.Size(16, 13);
+            this.labelControl7.TabIndex = 15;
+            this.labelControl7.Text = "Min";
+            // 
+            // labelControl8
+            // 
+            this.labelControl8.Location = new System.Drawing.Point(57, 103);
+            this.labelControl8.Name = "labelControl8";
+            this.labelControl8.Size = new System.Drawing.Size(23, 13);
+            this.labelControl8.TabIndex = 14;
+            this.labelControl8.Text = "Hora";
+            // 
+            // SegundoFinalSpinEdit
+            // 
+            this.SegundoFinalSpinEdit.EditValue = new decimal(new int[] {
+            0,
+            0,
+            0,
+            0});
+            this.SegundoFinalSpinEdit.Location = new System.Drawing.Point(224, 103);
+            this.SegundoFinalSpinEdit.Name = "SegundoFinalSpinEdit";
+            this.SegundoFinalSpinEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.SegundoFinalSpinEdit.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.SegundoFinalSpinEdit.Properties.Mask.EditMask = "00";
+            this.SegundoFinalSpinEdit.Properties.Mask.UseMaskAsDisplayFormat = true;
+            this.SegundoFinalSpinEdit.Properties.MaxValue = new decimal(new int[] {
+            59,
+            0,
+            0,
+            0});
+            this.SegundoFinalSpinEdit.Size = new System.Drawing.Size(50, 20);
+            this.SegundoFinalSpinEdit.StyleController = this.layoutControl1;
+            this.SegundoFinalSpinEdit.TabIndex = 13;
+            // 
+            // MinutoFinalSpinEdit
+            // 
+            this.MinutoFinalSpinEdit.EditValue = new decimal(new int[] {
+            0,
+            0,
+            0,
+            0});
+            this.MinutoFinalSpinEdit.Location = new System.Drawing.Point(154, 100);
+            this.MinutoFinalSpinEdit.Name = "MinutoFinalSpinEdit";
+            this.MinutoFinalSpinEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.MinutoFinalSpinEdit.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.MinutoFinalSpinEdit.Properties.Mask.EditMask = "00";
+            this.MinutoFinalSpinEdit.Properties.Mask.UseMaskAsDisplayFormat = true;
+            this.MinutoFinalSpinEdit.Properties.MaxValue = new decimal(new int[] {
+            59,
+            0,
+            0,
+            0});
+            this.MinutoFinalSpinEdit.Size = new System.Drawing.Size(50, 20);
+            this.MinutoFinalSpinEdit.StyleController = this.layoutControl1;
+            this.MinutoFinalSpinEdit.TabIndex = 12;
+            // 
+            // HoraFinalSpinEdit
+            // 
+            this.HoraFinalSpinEdit.EditValue = new decimal(new int[] {
+            0,
+            0,
+            0,
+            0});
+            this.HoraFinalSpinEdit.Location = new System.Drawing.Point(80, 100);
+            this.HoraFinalSpinEdit.Name = "HoraFinalSpinEdit";
+            this.HoraFinalSpinEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.HoraFinalSpinEdit.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.HoraFinalSpinEdit.Properties.Mask.EditMask = "00";
+            this.HoraFinalSpinEdit.Properties.Mask.UseMaskAsDisplayFormat = true;
+            this.HoraFinalSpinEdit.Properties.MaxValue = new decimal(new int[] {
+            23,
+            0,
+            0,
+            0});
+            this.HoraFinalSpinEdit.Size = new System.Drawing.Size(50, 20);
+            this.HoraFinalSpinEdit.StyleController = this.layoutControl1;
+            this.HoraFinalSpinEdit.TabIndex = 11;
+            // 
+            // labelControl5
+            // 
+            this.labelControl5.Location = new System.Drawing.Point(206, 53);
+            this.labelControl5.Name = "labelControl5";
+            this.labelControl5.Size = new System.Drawing.Size(18, 13);
+            this.labelControl5.TabIndex = 10;
+            this.labelControl5.Text = "Seg";
+            // 
+            // labelControl4
+            // 
+            this.labelControl4.Location = new System.Drawing.Point(133, 51);
+            this.labelControl4.Name = "labelControl4";
+            this.labelControl4.Size = new System.Drawing.Size(16, 13);
+            this.labelControl4.TabIndex = 9;
+            this.labelControl4.Text = "Min";
+            // 
+            // labelControl3
+            // 
+            this.labelControl3.Location = new System.Drawing.Point(57, 51);
+            this.labelControl3.Name = "labelControl3";
+            this.labelControl3.Size = new System.Drawing.Size(23, 13);
+            this.labelControl3.TabIndex = 8;
+            this.labelControl3.Text = "Hora";
+            // 
+            // SegundoInicialSpinEdit
+            // 
+            this.SegundoInicialSpinEdit.EditValue = new decimal(new int[] {
+            0,
+            0,
+            0,
+            0});
+            this.SegundoInicialSpinEdit.Location = new System.Drawing.Point(224, 50);
+            this.SegundoInicialSpinEdit.Name = "SegundoInicialSpinEdit";
+            this.SegundoInicialSpinEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.SegundoInicialSpinEdit.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.SegundoInicialSpinEdit.Properties.Mask.EditMask = "00";
+            this.SegundoInicialSpinEdit.Properties.Mask.UseMaskAsDisplayFormat = true;
+            this.SegundoInicialSpinEdit.Properties.MaxValue = new decimal(new int[] {
+            59,
+            0,
+            0,
+            0});
+            this.SegundoInicialSpinEdit.Size = new System.Drawing.Size(50, 20);
+            this.SegundoInicialSpinEdit.StyleController = this.layoutControl1;
+            this.SegundoInicialSpinEdit.TabIndex = 7;
+            // 
+            // MinutoInicialSpinEdit
+            // 
+            this.MinutoInicialSpinEdit.EditValue = new decimal(new int[] {
+            0,
+            0,
+            0,
+            0});
+            this.MinutoInicialSpinEdit.Location = new System.Drawing.Point(154, 49);
+            this.MinutoInicialSpinEdit.Name = "MinutoInicialSpinEdit";
+            this.MinutoInicialSpinEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.MinutoInicialSpinEdit.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.MinutoInicialSpinEdit.Properties.Mask.EditMask = "00";
+            this.MinutoInicialSpinEdit.Properties.Mask.UseMaskAsDisplayFormat = true;
+            this.MinutoInicialSpinEdit.Properties.MaxValue = new decimal(new int[] {
+            59,
+            0,
+            0,
+            0});
+            this.MinutoInicialSpinEdit.Size = new System.Drawing.Size(50, 20);
+            this.MinutoInicialSpinEdit.StyleController = this.layoutControl1;
+            this.MinutoInicialSpinEdit.TabIndex = 6;
+            // 
+            // labelControl2
+            // 
+            this.labelControl2.Location = new System.Drawing.Point(5, 77);
+            this.labelControl2.Name = "labelControl2";
+            this.labelControl2.Size = new System.Drawing.Size(58, 13);
+            this.labelControl2.TabIndex = 5;
+            this.labelControl2.Text = "Fecha Final:";
+            // 
+            // labelControl1
+            // 
+            this.labelControl1.Location = new System.Drawing.Point(5, 23);
+            this.labelControl1.Name = "labelControl1";
+            this.labelControl1.Size = new System.Drawing.Size(63, 13);
+            this.labelControl1.TabIndex = 4;
+            this.labelControl1.Text = "Fecha Inicial:";
+            // 
+            // InitialDateEdit
+            // 
+            this.InitialDateEdit.EditValue = null;
+            this.InitialDateEdit.Location = new System.Drawing.Point(80, 22);
+            this.InitialDateEdit.Name = "InitialDateEdit";
+            this.InitialDateEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.InitialDateEdit.Properties.CalendarTimeProperties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton()});
+            this.InitialDateEdit.Size = new System.Drawing.Size(177, 20);
+            toolTipTitleItem3.Text = "Fecha Inicial";
+            toolTipItem2.LeftIndent = 6;
+            toolTipItem2.Text = "Establezca la fecha inicial a buscar.";
+            toolTipTitleItem4.LeftIndent = 6;
+            toolTipTitleItem4.Text = "RalleNia";
+            superToolTip2.Items.Add(toolTipTitleItem3);
+            superToolTip2.Items.Add(toolTipItem2);
+            superToolTip2.Items.Add(toolTipSeparatorItem2);
+            superToolTip2.Items.Add(toolTipTitleItem4);
+            this.InitialDateEdit.SuperTip = superToolTip2;
+            this.InitialDateEdit.TabIndex = 2;
+            // 
+            // FinalDateEdit
+            // 
+            this.FinalDateEdit.EditValue = null;
+            this.FinalDateEdit.Location = new System.Drawing.Point(80, 74);
+            this.FinalDateEdit.Name = "FinalDateEdit";
+            this.FinalDateEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.FinalDateEdit.Properties.CalendarTimeProperties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton()});
+            this.FinalDateEdit.Size = new System.Drawing.Size(177, 20);
+            toolTipTitleItem5.Text = "Fecha Final";
+            toolTipItem3.LeftIndent = 6;
+            toolTipItem3.Text = "Establezca la fecha final a buscar.";
+            toolTipTitleItem6.LeftIndent = 6;
+            toolTipTitleItem6.Text = "RalleNia";
+            superToolTip3.Items.Add(toolTipTitleItem5);
+            superToolTip3.Items.Add(toolTipItem3);
+            superToolTip3.Items.Add(toolTipSeparatorItem3);
+            superToolTip3.Items.Add(toolTipTitleItem6);
+            this.FinalDateEdit.SuperTip = superToolTip3;
+            this.FinalDateEdit.TabIndex = 3;
+            // 
+            // HoraInicialSpinEdit
+            // 
+            this.HoraInicialSpinEdit.EditValue = new decimal(new int[] {
+            0,
+            0,
+            0,
+            0});
+            this.HoraInicialSpinEdit.Location = new System.Drawing.Point(80, 48);
+            this.HoraInicialSpinEdit.MenuManager = this.RibbonControl;
+            this.HoraInicialSpinEdit.Name = "HoraInicialSpinEdit";
+            this.HoraInicialSpinEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)});
+            this.HoraInicialSpinEdit.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.HoraInicialSpinEdit.Properties.Mask.EditMask = "00";
+            this.HoraInicialSpinEdit.Properties.Mask.UseMaskAsDisplayFormat = true;
+            this.HoraInicialSpinEdit.Properties.MaxValue = new decimal(new int[] {
+            23,
+            0,
+            0,
+            0});
+            this.HoraInicialSpinEdit.Size = new System.Drawing.Size(50, 20);
+            this.HoraInicialSpinEdit.TabIndex = 3;
+            // 
+            // groupControl3
+            // 
+            this.groupControl3.Controls.Add(this.InvoicesCheckEdit);
+            this.groupControl3.Controls.Add(this.ReceivedCheckEdit);
+            this.groupControl3.Location = new System.Drawing.Point(3, 3);
+            this.groupControl3.Name = "groupControl3";
+            this.groupControl3.Size = new System.Drawing.Size(328, 128);
+            this.groupControl3.TabIndex = 0;
+            this.groupControl3.Text = "Tipo de Comprobante";
+            this.groupControl3.Visible = false;
+            // 
+            // InvoicesCheckEdit
+            // 
+            this.InvoicesCheckEdit.Location = new System.Drawing.Point(14, 23);
+            this.InvoicesCheckEdit.Name = "InvoicesCheckEdit";
+            this.InvoicesCheckEdit.Properties.Caption = "Emitidos";
+            this.InvoicesCheckEdit.Size = new System.Drawing.Size(75, 19);
+            toolTipTitleItem7.Text = "Emitidos";
+            toolTipItem4.LeftIndent = 6;
+            toolTipItem4.Text = "Seleccione esta opción para buscar comprobantes emitidos.";
+            toolTipTitleItem8.LeftIndent = 6;
+            toolTipTitleItem8.Text = "RalleNia";
+            superToolTip4.Items.Add(toolTipTitleItem7);
+            superToolTip4.Items.Add(toolTipItem4);
+            superToolTip4.Items.Add(toolTipSeparatorItem4);
+            superToolTip4.Items.Add(toolTipTitleItem8);
+            this.InvoicesCheckEdit.SuperTip = superToolTip4;
+            this.InvoicesCheckEdit.TabIndex = 0;
+            // 
+            // ReceivedCheckEdit
+            // 
+            this.ReceivedCheckEdit.Location = new System.Drawing.Point(95, 23);
+            this.ReceivedCheckEdit.Name = "ReceivedCheckEdit";
+            this.ReceivedCheckEdit.Properties.Caption = "Recibidos";
+            this.ReceivedCheckEdit.Size = new System.Drawing.Size(75, 19);
+            toolTipTitleItem9.Text = "Recibidos";
+            toolTipItem5.LeftIndent = 6;
+            toolTipItem5.Text = "Seleccione esta opción para buscar comprobantes recibidos.";
+            toolTipTitleItem10.LeftIndent = 6;
+            toolTipTitleItem10.Text = "RalleNia";
+            superToolTip5.Items.Add(toolTipTitleItem9);
+            superToolTip5.Items.Add(toolTipItem5);
+            superToolTip5.Items.Add(toolTipSeparatorItem5);
+            superToolTip5.Items.Add(toolTipTitleItem10);
+            this.ReceivedCheckEdit.SuperTip = superToolTip5;
+            this.ReceivedCheckEdit.TabIndex = 1;
+            // 
+            // ProgresoGroupControl
+            // 
+            this.ProgresoGroupControl.Controls.Add(this.TotalLabelControl);
+            this.ProgresoGroupControl.Controls.Add(this.ReceivedLabelControl);
+            this.ProgresoGroupControl.Controls.Add(this.InvoicesLabelControl);
+            this.ProgresoGroupControl.Controls.Add(this.ImportLabelControl);
+            this.ProgresoGroupControl.Controls.Add(this.BusquedaLabelControl);
+            this.ProgresoGroupControl.Controls.Add(this.GralProgressBarControl);
+            this.ProgresoGroupControl.Controls.Add(this.BusqProgressBarControl);
+            this.ProgresoGroupControl.Location = new System.Drawing.Point(12, 254);
+            this.ProgresoGroupControl.Name = "ProgresoGroupControl";
+            this.ProgresoGroupControl.Size = new System.Drawing.Size(766, 179);
+            this.ProgresoGroupControl.TabIndex = 2;
+            this.ProgresoGroupControl.Text = "Progreso";
+            // 
+            // TotalLabelControl
+            // 
+            this.TotalLabelControl.Location = new System.Drawing.Point(16, 90);
+            this.TotalLabelControl.Name = "TotalLabelControl";
+            this.TotalLabelControl.Size = new System.Drawing.Size(37, 13);
+            this.TotalLabelControl.TabIndex = 6;
+            this.TotalLabelControl.Text = "Total: 0";
+            // 
+            // ReceivedLabelControl
+            // 
+            this.ReceivedLabelControl.Location = new System.Drawing.Point(16, 71);
+            this.ReceivedLabelControl.Name = "ReceivedLabelControl";
+            this.ReceivedLabelControl.Size = new System.Drawing.Size(61, 13);
+            this.ReceivedLabelControl.TabIndex = 5;
+            this.ReceivedLabelControl.Text = "Recibidos : 0";
+            // 
+            // InvoicesLabelControl
+            // 
+            this.InvoicesLabelControl.Location = new System.Drawing.Point(16, 52);
+            this.InvoicesLabelControl.Name = "InvoicesLabelControl";
+            this.InvoicesLabelControl.Size = new System.Drawing.Size(52, 13);
+            this.InvoicesLabelControl.TabIndex = 4;
+            this.InvoicesLabelControl.Text = "Emitidos: 0";
+            // 
+            // ImportLabelControl
+            // 
+            this.ImportLabelControl.Location = new System.Drawing.Point(5, 144);
+            this.ImportLabelControl.Name = "ImportLabelControl";
+            this.ImportLabelControl.Size = new System.Drawing.Size(133, 13);
+            this.ImportLabelControl.TabIndex = 3;
+            this.ImportLabelControl.Text = "Progreso de Análisis Por Día";
+            // 
+            // BusquedaLabelControl
+            // 
+            this.BusquedaLabelControl.Location = new System.Drawing.Point(7, 33);
+            this.BusquedaLabelControl.Name = "BusquedaLabelControl";
+            this.BusquedaLabelControl.Size = new System.Drawing.Size(108, 13);
+            this.BusquedaLabelControl.TabIndex = 2;
+            this.BusquedaLabelControl.Text = "Progreso de Búsqueda";
+            // 
+            // GralProgressBarControl
+            // 
+            this.GralProgressBarControl.Location = new System.Drawing.Point(5, 163);
+            this.GralProgressBarControl.Name = "GralProgressBarControl";
+            this.GralProgressBarControl.Properties.ShowTitle = true;
+            this.GralProgressBarControl.Size = new System.Drawing.Size(732, 18);
+            this.GralProgressBarControl.TabIndex = 0;
+            // 
+            // BusqProgressBarControl
+            // 
+            this.BusqProgressBarControl.Location = new System.Drawing.Point(5, 109);
+            this.BusqProgressBarControl.Name = "BusqProgressBarControl";
+            this.BusqProgressBarControl.Properties.ShowTitle = true;
+            this.BusqProgressBarControl.Size = new System.Drawing.Size(732, 18);
+            this.BusqProgressBarControl.TabIndex = 1;
+            // 
+            // DirectoriobuttonEdit
+            // 
+            this.DirectoriobuttonEdit.Location = new System.Drawing.Point(45, 230);
+            this.DirectoriobuttonEdit.Name = "DirectoriobuttonEdit";
+            this.DirectoriobuttonEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton()});
+            this.DirectoriobuttonEdit.Size = new System.Drawing.Size(733, 20);
+            this.DirectoriobuttonEdit.StyleController = this.layoutControl1;
+            this.DirectoriobuttonEdit.TabIndex = 4;
+            this.DirectoriobuttonEdit.ButtonClick += new DevExpress.XtraEditors.Controls.ButtonPressedEventHandler(this.DirectoriobuttonEdit_ButtonClick_1);
+            this.DirectoriobuttonEdit.ButtonPressed += new DevExpress.XtraEditors.Controls.ButtonPressedEventHandler(this.DirectoriobuttonEdit_ButtonPressed);
+            this.DirectoriobuttonEdit.EditValueChanged += new System.EventHandler(this.DirectoriobuttonEdit_EditValueChanged);
+            // 
+            // layoutControlGroup1
+            // 
+            this.layoutControlGroup1.CustomizationFormText = "Root";
+            this.layoutControlGroup1.EnableIndentsWithoutBorders = DevExpress.Utils.DefaultBoolean.True;
+            this.layoutControlGroup1.GroupBordersVisible = false;
+            this.layoutControlGroup1.Items.AddRange(new DevExpress.XtraLayout.BaseLayoutItem[] {
+            this.layoutControlItem3,
+            this.layoutControlItem4,
+            this.layoutControlItem1});
+            this.layoutControlGroup1.Name = "Root";
+            this.layoutControlGroup1.Size = new System.Drawing.Size(790, 445);
+            this.layoutControlGroup1.TextVisible = false;
+            // 
+            // layoutControlItem3
+            // 
+            this.layoutControlItem3.Control = this.ProgresoGroupControl;
+            this.layoutControlItem3.CustomizationFormText = "layoutControlItem3";
+            this.layoutControlItem3.Location = new System.Drawing.Point(0, 242);
+            this.layoutControlItem3.Name = "layoutControlItem3";
+            this.layoutControlItem3.Size = new System.Drawing.Size(770, 183);
+            this.layoutControlItem3.TextSize = new System.Drawing.Size(0, 0);
+            this.layoutControlItem3.TextVisible = false;
+            // 
+            // layoutControlItem4
+            // 
+            this.layoutControlItem4.Control = this.ParamsNavigationPane;
+            this.layoutControlItem4.Location = new System.Drawing.Point(0, 0);
+            this.layoutControlItem4.Name = "layoutControlItem4";
+            this.layoutControlItem4.Size = new System.Drawing.Size(770, 218);
+            this.layoutControlItem4.TextSize = new System.Drawing.Size(0, 0);
+            this.layoutControlItem4.TextVisible = false;
+            // 
+            // layoutControlItem1
+            // 
+            this.layoutControlItem1.Control = this.DirectoriobuttonEdit;
+            this.layoutControlItem1.ControlAlignment = System.Drawing.ContentAlignment.TopLeft;
+            this.layoutControlItem1.CustomizationFormText = "Ruta :";
+            this.layoutControlItem1.Location = new System.Drawing.Point(0, 218);
+            this.layoutControlItem1.Name = "layoutControlItem1";
+            this.layoutControlItem1.Size = new System.Drawing.Size(770, 24);
+            this.layoutControlItem1.Text = "Ruta :";
+            this.layoutControlItem1.TextSize = new System.Drawing.Size(30, 13);
+            // 
+            // panelControl6
+            // 
+            this.panelControl6.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder;
+            this.panelControl6.Controls.Add(this.CompanyLabelControl);
+            this.panelControl6.Dock = System.Windows.Forms.DockStyle.Top;
+            this.panelControl6.Location = new System.Drawing.Point(0, 0);
+            this.panelControl6.Name = "panelControl6";
+            this.panelControl6.Size = new System.Drawing.Size(790, 24);
+            this.panelControl6.TabIndex = 0;
+            // 
+            // CompanyLabelControl
+            // 
+            this.CompanyLabelControl.Appearance.Font = new System.Drawing.Font("Tahoma", 9.75F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.CompanyLabelControl.Appearance.Options.UseFont = true;
+            this.CompanyLabelControl.Location = new System.Drawing.Point(19, 6);
+            this.CompanyLabelControl.Name = "CompanyLabelControl";
+            this.CompanyLabelControl.Size = new System.Drawing.Size(207, 16);
+            this.CompanyLabelControl.TabIndex = 0;
+            this.CompanyLabelControl.Text = "Datos de la Empresa:   {0} - {1}";
+            // 
+            // ribbonPage1
+            // 
+            this.ribbonPage1.Groups.AddRange(new DevExpress.XtraBars.Ribbon.RibbonPageGroup[] {
+            this.ribbonPageGroup1});
+            this.ribbonPage1.Name = "ribbonPage1";
+            this.ribbonPage1.Text = "General";
+            // 
+            // ribbonPageGroup1
+            // 
+            this.ribbonPageGroup1.ItemLinks.Add(this.startbarButtonItem);
+            this.ribbonPageGroup1.Name = "ribbonPageGroup1";
+            this.ribbonPageGroup1.Text = "Proceso";
+            // 
+            // startbarButtonItem
+            // 
+            this.startbarButtonItem.Caption = "Iniciar";
+            this.startbarButtonItem.Id = 9;
+            this.startbarButtonItem.ImageOptions.LargeImage = global::AuditaNET.Properties.Resources.StartProcess;
+            this.startbarButtonItem.Name = "startbarButtonItem";
+            toolTipTitleItem11.Text = "Iniciar";
+            toolTipItem6.LeftIndent = 6;
+            toolTipItem6.Text = "Inicia proceso de búsqueda de comprobantes.";
+            toolTipTitleItem12.LeftIndent = 6;
+            toolTipTitleItem12.Text = "RalleNia";
+            superToolTip6.Items.Add(toolTipTitleItem11);
+            superToolTip6.Items.Add(toolTipItem6);
+            superToolTip6.Items.Add(toolTipSeparatorItem6);
+            superToolTip6.Items.Add(toolTipTitleItem12);
+            this.startbarButtonItem.SuperTip = superToolTip6;
+            this.startbarButtonItem.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.startbarButtonItem_ItemClick);
+            // 
+            // SubmitBarButtonItem
+            // 
+            this.SubmitBarButtonItem.Caption = "Enviar";
+            this.SubmitBarButtonItem.Id = 9;
+            this.SubmitBarButtonItem.ImageOptions.LargeImage = global::AuditaNET.Properties.Resources.if_application_get_35652;
+            this.SubmitBarButtonItem.Name = "SubmitBarButtonItem";
+            this.SubmitBarButtonItem.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.Large;
+            toolTipTitleItem13.Text = "Enviar";
+            toolTipItem7.LeftIndent = 6;
+            toolTipItem7.Text = "Inicia el proceso, en base a los atributos definidos en los campos inferiores.";
+            toolTipTitleItem14.LeftIndent = 6;
+            toolTipTitleItem14.Text = "RalleNia";
+            superToolTip7.Items.Add(toolTipTitleItem13);
+            superToolTip7.Items.Add(toolTipItem7);
+            superToolTip7.Items.Add(toolTipSeparatorItem7);
+            superToolTip7.Items.Add(toolTipTitleItem14);
+            this.SubmitBarButtonItem.SuperTip = superToolTip7;
+            // 
+            // ActualizarbarButtonItem
+            // 
+            this.ActualizarbarButtonItem.Caption = "Actualizar";
+            this.ActualizarbarButtonItem.Id = 10;
+            this.ActualizarbarButtonItem.ImageOptions.LargeImage = global::AuditaNET.Properties.Resources.update;
+            this.ActualizarbarButtonItem.Name = "ActualizarbarButtonItem";
+            toolTipTitleItem15.Text = "Actualizar";
+            toolTipItem8.LeftIndent = 6;
+            toolTipItem8.Text = "Recarga la tabla inferior así como los valores para ver el estado actual de las solicitudes.";
+            toolTipTitleItem16.LeftIndent = 6;
+            toolTipTitleItem16.Text = "RalleNia";
+            superToolTip8.Items.Add(toolTipTitleItem15);
+            superToolTip8.Items.Add(toolTipItem8);
+            superToolTip8.Items.Add(toolTipSeparatorItem8);
+            superToolTip8.Items.Add(toolTipTitleItem16);
+            this.ActualizarbarButtonItem.SuperTip = superToolTip8;
+            // 
+            // CantidadesbarSubItem
+            // 
+            this.CantidadesbarSubItem.Caption = "Fechas";
+            this.CantidadesbarSubItem.Id = 11;
+            this.CantidadesbarSubItem.ImageOptions.LargeImage = global::AuditaNET.Properties.Resources.Tablita;
+            this.CantidadesbarSubItem.LinksPersistInfo.AddRange(new DevExpress.XtraBars.LinkPersistInfo[] {
+            new DevExpress.XtraBars.LinkPersistInfo(this.barButtonItem2),
+            new DevExpress.XtraBars.LinkPersistInfo(DevExpress.XtraBars.BarLinkUserDefines.PaintStyle, this.ConsultadasEbarButtonItem, DevExpress.XtraBars.BarItemPaintStyle.Standard),
+            new DevExpress.XtraBars.LinkPersistInfo(this.ConsultadasRbarButtonItem)});
+            this.CantidadesbarSubItem.Name = "CantidadesbarSubItem";
+            toolTipTitleItem17.Text = "Fechas";
+            toolTipItem9.LeftIndent = 6;
+            toolTipItem9.Text = "Herramientas que ayudan a decir el rango de fechas a consultar.";
+            toolTipTitleItem18.LeftIndent = 6;
+            toolTipTitleItem18.Text = "RalleNia";
+            superToolTip9.Items.Add(toolTipTitleItem17);
+            superToolTip9.Items.Add(toolTipItem9);
+            superToolTip9.Items.Add(toolTipSeparatorItem9);
+            superToolTip9.Items.Add(toolTipTitleItem18);
+            this.CantidadesbarSubItem.SuperTip = superToolTip9;
+            // 
+            // barButtonItem2
+            // 
+            this.barButtonItem2.Caption = "Analizadas";
+            this.barButtonItem2.Id = 13;
+            this.barButtonItem2.Name = "barButtonItem2";
+            // 
+            // ConsultadasEbarButtonItem
+            // 
+            this.ConsultadasEbarButtonItem.Caption = "Consultadas [Emitidos]";
+            this.ConsultadasEbarButtonItem.Id = 12;
+            this.ConsultadasEbarButtonItem.Name = "ConsultadasEbarButtonItem";
+            // 
+            // ConsultadasRbarButtonItem
+            // 
+            this.ConsultadasRbarButtonItem.Caption = "Consultadas [Recibidos]";
+            this.ConsultadasRbarButtonItem.Id = 14;
+            this.ConsultadasRbarButtonItem.Name = "ConsultadasRbarButtonItem";
+            // 
+            // OptionsRibbonPage
+            // 
+            this.OptionsRibbonPage.Groups.AddRange(new DevExpress.XtraBars.Ribbon.RibbonPageGroup[] {
+            this.GeneralRibbonPageGroup});
+            this.OptionsRibbonPage.Name = "OptionsRibbonPage";
+            this.OptionsRibbonPage.Text = "Opciones";
+            // 
+            // GeneralRibbonPageGroup
+            // 
+            this.GeneralRibbonPageGroup.ItemLinks.Add(this.SubmitBarButtonItem);
+            this.GeneralRibbonPageGroup.ItemLinks.Add(this.ActualizarbarButtonItem);
+            this.GeneralRibbonPageGroup.ItemLinks.Add(this.CantidadesbarSubItem);
+            this.GeneralRibbonPageGroup.Name = "GeneralRibbonPageGroup";
+            this.GeneralRibbonPageGroup.Text = "General";
+            // 
+            // openFileDialog1
+            // 
+            this.openFileDialog1.FileName = "openFileDialog1";
+            // 
+            // xANC610013
+            // 
+            this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
+            this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+            this.ClientSize = new System.Drawing.Size(790, 630);
+            this.DescripcionFormulario = "Formulario para el Análisis de Metadatos por WS, permite realizar el conteo de los metadatos de un día al realizar una petición por webService. ";
+            this.FechaCreacionFormulario = new System.DateTime(2019, 9, 6, 0, 0, 0, 0);
+            this.IconOptions.Icon = ((System.Drawing.Icon)(resources.GetObject("xANC610013.IconOptions.Icon")));
+            this.Name = "xANC610013";
+            this.ProgramadorAutor = "Laura Torres";
+            this.ProgramadorUltimaModificación = "";
+            this.Text = "Análisis Mediante Metadatos SAT [WS] Alto Volumen";
+            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.xANC400010_FormClosing);
+            this.Load += new System.EventHandler(this.xANC610013_Load);
+            ((System.ComponentModel.ISupportInitialize)(this.RibbonControl)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ClientPanel)).EndInit();
+            this.ClientPanel.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.GeneralSmallImageCollection)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.RepositoryItemProgressBar1)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl1)).EndInit();
+            this.panelControl1.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl7)).EndInit();
+            this.panelControl7.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControl1)).EndInit();
+            this.layoutControl1.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.ParamsNavigationPane)).EndInit();
+            this.ParamsNavigationPane.ResumeLayout(false);
+            this.navigationPage1.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.groupControl4)).EndInit();
+            this.groupControl4.ResumeLayout(false);
+            this.groupControl4.PerformLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.SegundoFinalSpinEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.MinutoFinalSpinEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.HoraFinalSpinEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.SegundoInicialSpinEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.MinutoInicialSpinEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.InitialDateEdit.Properties.CalendarTimeProperties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.InitialDateEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.FinalDateEdit.Properties.CalendarTimeProperties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.FinalDateEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.HoraInicialSpinEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.groupControl3)).EndInit();
+            this.groupControl3.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.InvoicesCheckEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ReceivedCheckEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ProgresoGroupControl)).EndInit();
+            this.ProgresoGroupControl.ResumeLayout(false);
+            this.ProgresoGroupControl.PerformLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.GralProgressBarControl.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.BusqProgressBarControl.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.DirectoriobuttonEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlGroup1)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlItem3)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlItem4)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.layoutControlItem1)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl6)).EndInit();
+            this.panelControl6.ResumeLayout(false);
+            this.panelControl6.PerformLayout();
+            this.ResumeLayout(false);
+            this.PerformLayout();
+
+        }
+
+        #endregion
+
+        private DevExpress.XtraEditors.PanelControl panelControl1;
+        private DevExpress.XtraEditors.PanelControl panelControl7;
+        private DevExpress.XtraLayout.LayoutControl layoutControl1;
+        private DevExpress.XtraEditors.GroupControl ProgresoGroupControl;
+        private DevExpress.XtraEditors.LabelControl TotalLabelControl;
+        private DevExpress.XtraEditors.LabelControl ReceivedLabelControl;
+        private DevExpress.XtraEditors.LabelControl InvoicesLabelControl;
+        private DevExpress.XtraEditors.LabelControl ImportLabelControl;
+        private DevExpress.XtraEditors.LabelControl BusquedaLabelControl;
+        private DevExpress.XtraEditors.ProgressBarControl GralProgressBarControl;
+        private DevExpress.XtraEditors.ProgressBarControl BusqProgressBarControl;
+        private DevExpress.XtraEditors.LabelControl labelControl2;
+        private DevExpress.XtraEditors.LabelControl labelControl1;
+        private DevExpress.XtraEditors.DateEdit FinalDateEdit;
+        private DevExpress.XtraEditors.DateEdit InitialDateEdit;
+        private DevExpress.XtraEditors.CheckEdit ReceivedCheckEdit;
+        private DevExpress.XtraEditors.CheckEdit InvoicesCheckEdit;
+        private DevExpress.XtraLayout.LayoutControlGroup layoutControlGroup1;
+        private DevExpress.XtraLayout.LayoutControlItem layoutControlItem3;
+        private DevExpress.XtraEditors.PanelControl panelControl6;
+        private DevExpress.XtraEditors.LabelControl CompanyLabelControl;
+        private DevExpress.XtraBars.Ribbon.RibbonPage ribbonPage1;
+        private DevExpress.XtraBars.Ribbon.RibbonPageGroup ribbonPageGroup1;
+        private DevExpress.XtraBars.BarButtonItem startbarButtonItem;
+        private DevExpress.XtraBars.Navigation.NavigationPane ParamsNavigationPane;
+        private DevExpress.XtraBars.Navigation.NavigationPage navigationPage1;
+        private DevExpress.XtraEditors.GroupControl groupControl4;
+        private DevExpress.XtraEditors.GroupControl groupControl3;
+        private DevExpress.XtraLayout.LayoutControlItem layoutControlItem4;
+        private DevExpress.XtraEditors.SpinEdit HoraInicialSpinEdit;
+        private DevExpress.XtraBars.BarButtonItem SubmitBarButtonItem;
+        private DevExpress.XtraBars.BarButtonItem ActualizarbarButtonItem;
+        private DevExpress.XtraBars.BarSubItem CantidadesbarSubItem;
+        private DevExpress.XtraBars.BarButtonItem barButtonItem2;
+        private DevExpress.XtraBars.BarButtonItem ConsultadasEbarButtonItem;
+        private DevExpress.XtraBars.BarButtonItem ConsultadasRbarButtonItem;
+        private DevExpress.XtraBars.Ribbon.RibbonPage OptionsRibbonPage;
+        private DevExpress.XtraBars.Ribbon.RibbonPageGroup GeneralRibbonPageGroup;
+        private DevExpress.XtraEditors.SpinEdit MinutoInicialSpinEdit;
+        private DevExpress.XtraEditors.LabelControl labelControl3;
+        private DevExpress.XtraEditors.SpinEdit SegundoInicialSpinEdit;
+        private DevExpress.XtraEditors.LabelControl labelControl5;
+        private DevExpress.XtraEditors.LabelControl labelControl4;
+        private DevExpress.XtraEditors.SpinEdit HoraFinalSpinEdit;
+        private DevExpress.XtraEditors.SpinEdit MinutoFinalSpinEdit;
+        private DevExpress.XtraEditors.LabelControl labelControl6;
+        private DevExpress.XtraEditors.LabelControl labelControl7;
+        private DevExpress.XtraEditors.LabelControl labelControl8;
+        private DevExpress.XtraEditors.SpinEdit SegundoFinalSpinEdit;
+        private DevExpress.XtraEditors.ButtonEdit DirectoriobuttonEdit;
+        private DevExpress.XtraLayout.LayoutControlItem layoutControlItem1;
+        private System.Windows.Forms.OpenFileDialog openFileDialog1;
+    }
+}

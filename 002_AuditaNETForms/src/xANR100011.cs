@@ -1,0 +1,506 @@
+using AuditaNET.Properties;
+using DevExpress.XtraEditors;
+using DevExpress.XtraEditors.Controls;
+using DevExpress.XtraPivotGrid;
+using LORVAVEX.MINETRA.Presentation.Base;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
+using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
+using LORVAVEX.MINETRA.WinForms.Common.Classes;
+using System;
+using System.Windows.Forms;
+
+namespace AuditaNET.Forms {
+
+    public class xANR100011 : LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm {
+
+        private System.ComponentModel.IContainer components;
+        private DevExpress.XtraBars.BarButtonItem ShowMonthViewbarButtonItem;
+        private DevExpress.XtraBars.BarButtonItem ShowbarButtonItem;
+        private DevExpress.XtraBars.BarButtonItem PrintPreviewbarButtonItem;
+        private DevExpress.XtraBars.BarButtonItem Export2ExcelbarButtonItem;
+        private DevExpress.XtraBars.BarEditItem aniobarEditItem;
+        private DevExpress.XtraEditors.Repository.RepositoryItemButtonEdit repositoryItemButtonEdit1;
+        private DevExpress.XtraBars.Ribbon.RibbonPage ribbonPage1;
+        private DevExpress.XtraBars.Ribbon.RibbonPageGroup VistasPageGroup;
+        private DevExpress.XtraBars.Ribbon.RibbonPageGroup HerramientasPageGroup;
+        private DevExpress.XtraEditors.ButtonEdit Año2ButtonEdit;
+        private DevExpress.XtraEditors.LabelControl labelControl1;
+        internal DevExpress.Utils.ImageCollection LargeImageCollection;
+        private DevExpress.XtraPivotGrid.PivotGridControl ResultpivotGridControl;
+        private DevExpress.XtraEditors.PanelControl panelControl1;
+        private DevExpress.XtraPivotGrid.PivotGridField AniopivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField MespivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField OrigenpivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField TipoComprobantepivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField AgrupacionpivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField ComprobantespivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField SubtotalpivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField IvapivotGridField;
+        private DevExpress.XtraPivotGrid.PivotGridField TotalpivotGridField;
+        private DevExpress.XtraEditors.LabelControl OrigenlabelControl;
+        private DevExpress.XtraPivotGrid.PivotGridField FuentepivotGridField;
+
+        public xANR100011() {
+            InitializeComponent();
+        }
+
+        private void ShowMonthViewbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e) {
+            try {
+                // Opens the monthly view as a modal dialog. The using block disposes it once the
+                // dialog closes.
+                using (xANC110012 _Acopiados_Conciliacion = new xANC110012()) {
+                    _Acopiados_Conciliacion.CurrentSatellite = xANC110012.SatelliteType.AuditaNET;
+                    _Acopiados_Conciliacion.ShowDialog();
+                }
+            } catch (Exception ex) {
+                MessageBox.Show(string.Format("ShowMonthViewbarButtonItem_ItemClick: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+            }
+        }
+
+        private void ShowbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e) {
+        }
+
+        /// <summary>
+        /// The permissions must be loaded before the user can query, because the origin label they
+        /// fill is the query filter. The year defaults to the current one.
+        /// </summary>
+        private void xANR100010_Load(object sender, System.EventArgs e) {
+            try {
+                Año2ButtonEdit.EditValue = DateTime.Now.Year;
+                FormNameBarStaticItem.Caption = this.Name;
+                LoadUserPermissions();
+                // A failed layout restore is swallowed, so the screen still opens with the
+                // designer layout.
+                try {
+                    new CLS_xtraPivotGridControl().RestoreDevexpressLayout(this.Name, null, ResultpivotGridControl);
+                } catch { }
+            } catch (Exception ex) {
+                MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+            }
+        }
+
+        private void Año2ButtonEdit_ButtonClick(object sender, ButtonPressedEventArgs e) {
+            try {
+                // DoEvents lets the wait cursor paint before the query blocks the UI thread. The
+                // finally block restores the cursor even when the query fails.
+                Cursor = Cursors.WaitCursor;
+                Application.DoEvents();
+                CLS_gMaestraSAT_BAL _gMaestraSAT_Bal = new CLS_gMaestraSAT_BAL();
+                // A year that cannot be converted to an integer throws here and is reported
+                // through the message box. The grid then keeps its previous data.
+                ResultpivotGridControl.DataSource = _gMaestraSAT_Bal.GetResumenAnual(Convert.ToInt32(Año2ButtonEdit.EditValue), OrigenlabelControl.Text);
+            } catch (Exception ex) {
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+            } finally {
+                Cursor = Cursors.Default;
+            }
+        }
+
+        private void PrintPreviewbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e) {
+            ResultpivotGridControl.ShowPrintPreview();
+        }
+
+        private void Export2ExcelbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e) {
+            CLS_Excel.ExportAndOpenExcelFile(ResultpivotGridControl);
+        }
+
+        private void ResultpivotGridControl_CustomDrawCell(object sender, PivotCustomDrawCellEventArgs e) {
+            if (e != null) {
+                // Matching is by caption and ignores case. That is why the "IVA" caption still
+                // matches "Iva". Renaming any of these three captions turns off the red coloring
+                // for that field.
+                if (string.Compare(e.DataField.Caption, "Total", true) == 0 || string.Compare(e.DataField.Caption, "Iva", true) == 0 || string.Compare(e.DataField.Caption, "SubTotal", true) == 0) {
+                    // DBNull is checked before Convert.ToDecimal, which would otherwise throw on
+                    // an empty cell.
+                    if (e.Value != null && e.Value != System.DBNull.Value && Convert.ToDecimal(e.Value) < 0) {
+                        e.Appearance.ForeColor = System.Drawing.Color.Red;
+                    }
+                }
+            }
+        }
+
+        private void xANR100011_FormClosing(object sender, FormClosingEventArgs e) {
+            // Saves under the same form name that Load restores from, so renaming the form loses
+            // the stored layout.
+            new CLS_xtraPivotGridControl().SaveDevexpressLayout(this.Name, null, ResultpivotGridControl);
+        }
+
+        /// <summary>
+        /// Builds the origin filter later passed to GetResumenAnual as a quoted, comma-separated
+        /// list in permission order: Clientes, Proveedores, then Recibos de Nómina. With
+        /// permissions 0 and 2 granted, the label reads 'Clientes','Recibos de Nómina'. If no
+        /// permission is granted or the permission object is null, the label stays as it was.
+        /// </summary>
+        private void LoadUserPermissions() {
+            try {
+                CLS_PermissionBAL _PermissionBAL = new CLS_PermissionBAL();
+                LORVAVEX.EVRERA.Classes.CLS_PERMISOS _Permisos = _PermissionBAL.GetUserPermissionsOverAuditaNet();
+                if (_Permisos != null) {
+                    // Each of the three origins adds a comma only when something is already in the
+                    // list, so there is never a leading comma.
+                    if (_Permisos[0]) {
+                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'Clientes'" : string.Concat("'Clientes'");
+                    }
+                    if (_Permisos[1]) {
+                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'Proveedores'" : string.Concat("'Proveedores'");
+                    }
+                    if (_Permisos[2]) {
+                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'Recibos de Nómina'" : string.Concat("'Recibos de Nómina'");
+                    }
+                }
+            } catch (Exception _Exception) {
+                MessageBox.Show(string.Format("LoadUserPermissions: {0}", _Exception.Message));
+            }
+        }
+
+        protected override void Dispose(bool disposing) {
+            if (disposing && components != null) {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
+        private void InitializeComponent() {
+            this.components = new System.ComponentModel.Container();
+            DevExpress.Utils.SerializableAppearanceObject serializableAppearanceObject1 = new DevExpress.Utils.SerializableAppearanceObject();
+            System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(xANR100011));
+            this.ribbonPage1 = new DevExpress.XtraBars.Ribbon.RibbonPage();
+            this.VistasPageGroup = new DevExpress.XtraBars.Ribbon.RibbonPageGroup();
+            this.ShowMonthViewbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.ShowbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.HerramientasPageGroup = new DevExpress.XtraBars.Ribbon.RibbonPageGroup();
+            this.PrintPreviewbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.Export2ExcelbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
+            this.aniobarEditItem = new DevExpress.XtraBars.BarEditItem();
+            this.repositoryItemButtonEdit1 = new DevExpress.XtraEditors.Repository.RepositoryItemButtonEdit();
+            this.labelControl1 = new DevExpress.XtraEditors.LabelControl();
+            this.Año2ButtonEdit = new DevExpress.XtraEditors.ButtonEdit();
+            this.LargeImageCollection = new DevExpress.Utils.ImageCollection(this.components);
+            this.ResultpivotGridControl = new DevExpress.XtraPivotGrid.PivotGridControl();
+            this.AniopivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.MespivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.OrigenpivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.TipoComprobantepivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.AgrupacionpivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.ComprobantespivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.SubtotalpivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.IvapivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.TotalpivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.FuentepivotGridField = new DevExpress.XtraPivotGrid.PivotGridField();
+            this.panelControl1 = new DevExpress.XtraEditors.PanelControl();
+            this.OrigenlabelControl = new DevExpress.XtraEditors.LabelControl();
+            ((System.ComponentModel.ISupportInitialize)(this.RibbonControl)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ClientPanel)).BeginInit();
+            this.ClientPanel.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.GeneralSmallImageCollection)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.RepositoryItemProgressBar1)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.repositoryItemButtonEdit1)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.Año2ButtonEdit.Properties)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.LargeImageCollection)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ResultpivotGridControl)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl1)).BeginInit();
+            this.panelControl1.SuspendLayout();
+            this.SuspendLayout();
+            // 
+            // RibbonControl
+            // 
+            this.RibbonControl.ExpandCollapseItem.Id = 0;
+            this.RibbonControl.Items.AddRange(new DevExpress.XtraBars.BarItem[] {
+            this.ShowMonthViewbarButtonItem,
+            this.ShowbarButtonItem,
+            this.PrintPreviewbarButtonItem,
+            this.Export2ExcelbarButtonItem,
+            this.aniobarEditItem});
+            this.RibbonControl.LargeImages = this.LargeImageCollection;
+            this.RibbonControl.MaxItemId = 14;
+            this.RibbonControl.Pages.AddRange(new DevExpress.XtraBars.Ribbon.RibbonPage[] {
+            this.ribbonPage1});
+            this.RibbonControl.RepositoryItems.AddRange(new DevExpress.XtraEditors.Repository.RepositoryItem[] {
+            this.repositoryItemButtonEdit1});
+            this.RibbonControl.Size = new System.Drawing.Size(780, 131);
+            this.RibbonControl.Toolbar.ShowCustomizeItem = false;
+            // 
+            // ClientPanel
+            // 
+            this.ClientPanel.Controls.Add(this.ResultpivotGridControl);
+            this.ClientPanel.Controls.Add(this.panelControl1);
+            this.ClientPanel.Location = new System.Drawing.Point(0, 131);
+            this.ClientPanel.Size = new System.Drawing.Size(780, 417);
+            // 
+            // GeneralSmallImageCollection
+            // 
+            this.GeneralSmallImageCollection.ImageStream = ((DevExpress.Utils.ImageCollectionStreamer)(resources.GetObject("GeneralSmallImageCollection.ImageStream")));
+            this.GeneralSmallImageCollection.Images.SetKeyName(0, "exit_24_hot.png");
+            this.GeneralSmallImageCollection.Images.SetKeyName(1, "user_32.png");
+            this.GeneralSmallImageCollection.Images.SetKeyName(2, "win_32_hot.png");
+            this.GeneralSmallImageCollection.Images.SetKeyName(3, "Help.png");
+            this.GeneralSmallImageCollection.Images.SetKeyName(4, "1412975925_Revert.png");
+            // 
+            // ribbonPage1
+            // 
+            this.ribbonPage1.Groups.AddRange(new DevExpress.XtraBars.Ribbon.RibbonPageGroup[] {
+            this.VistasPageGroup,
+            this.HerramientasPageGroup});
+            this.ribbonPage1.Name = "ribbonPage1";
+            this.ribbonPage1.Text = "Resumen Anual";
+            // 
+            // VistasPageGroup
+            // 
+            this.VistasPageGroup.ItemLinks.Add(this.ShowMonthViewbarButtonItem);
+            this.VistasPageGroup.ItemLinks.Add(this.ShowbarButtonItem);
+            this.VistasPageGroup.Name = "VistasPageGroup";
+            this.VistasPageGroup.Text = "Vistas";
+            // 
+            // ShowMonthViewbarButtonItem
+            // 
+            this.ShowMonthViewbarButtonItem.Caption = "Vista Mensual";
+            this.ShowMonthViewbarButtonItem.Id = 9;
+            this.ShowMonthViewbarButtonItem.LargeImageIndex = 6;
+            this.ShowMonthViewbarButtonItem.Name = "ShowMonthViewbarButtonItem";
+            this.ShowMonthViewbarButtonItem.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.ShowMonthViewbarButtonItem_ItemClick);
+            // 
+            // ShowbarButtonItem
+            // 
+            this.ShowbarButtonItem.Caption = "Mostrar Gráfica";
+            this.ShowbarButtonItem.Id = 10;
+            this.ShowbarButtonItem.LargeImageIndex = 5;
+            this.ShowbarButtonItem.Name = "ShowbarButtonItem";
+            this.ShowbarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
+            this.ShowbarButtonItem.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.ShowbarButtonItem_ItemClick);
+            // 
+            // HerramientasPageGroup
+            // 
+            this.HerramientasPageGroup.ItemLinks.Add(this.PrintPreviewbarButtonItem);
+            this.HerramientasPageGroup.ItemLinks.Add(this.Export2ExcelbarButtonItem);
+            this.HerramientasPageGroup.Name = "HerramientasPageGroup";
+            this.HerramientasPageGroup.Text = "Herramientas";
+            // 
+            // PrintPreviewbarButtonItem
+            // 
+            this.PrintPreviewbarButtonItem.Caption = "Vista Previa";
+            this.PrintPreviewbarButtonItem.Id = 11;
+            this.PrintPreviewbarButtonItem.LargeImageIndex = 2;
+            this.PrintPreviewbarButtonItem.Name = "PrintPreviewbarButtonItem";
+            this.PrintPreviewbarButtonItem.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.PrintPreviewbarButtonItem_ItemClick);
+            // 
+            // Export2ExcelbarButtonItem
+            // 
+            this.Export2ExcelbarButtonItem.Caption = "Exportar a Excel";
+            this.Export2ExcelbarButtonItem.Id = 12;
+            this.Export2ExcelbarButtonItem.LargeImageIndex = 1;
+            this.Export2ExcelbarButtonItem.Name = "Export2ExcelbarButtonItem";
+            this.Export2ExcelbarButtonItem.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.Export2ExcelbarButtonItem_ItemClick);
+            // 
+            // aniobarEditItem
+            // 
+            this.aniobarEditItem.Caption = "Año:";
+            this.aniobarEditItem.Edit = this.repositoryItemButtonEdit1;
+            this.aniobarEditItem.Id = 13;
+            this.aniobarEditItem.Name = "aniobarEditItem";
+            // 
+            // repositoryItemButtonEdit1
+            // 
+            this.repositoryItemButtonEdit1.AutoHeight = false;
+            this.repositoryItemButtonEdit1.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton()});
+            this.repositoryItemButtonEdit1.Name = "repositoryItemButtonEdit1";
+            // 
+            // labelControl1
+            // 
+            this.labelControl1.Location = new System.Drawing.Point(10, 12);
+            this.labelControl1.Name = "labelControl1";
+            this.labelControl1.Size = new System.Drawing.Size(23, 13);
+            this.labelControl1.TabIndex = 9;
+            this.labelControl1.Text = "Año:";
+            // 
+            // Año2ButtonEdit
+            // 
+            this.Año2ButtonEdit.Location = new System.Drawing.Point(39, 9);
+            this.Año2ButtonEdit.MenuManager = this.RibbonControl;
+            this.Año2ButtonEdit.Name = "Año2ButtonEdit";
+            this.Año2ButtonEdit.Properties.Buttons.AddRange(new DevExpress.XtraEditors.Controls.EditorButton[] {
+            new DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Glyph, "", -1, true, true, false, DevExpress.XtraEditors.ImageLocation.MiddleLeft, Resources.Search, new DevExpress.Utils.KeyShortcut(System.Windows.Forms.Keys.None), serializableAppearanceObject1, "", null, null, true)});
+            this.Año2ButtonEdit.Size = new System.Drawing.Size(129, 22);
+            this.Año2ButtonEdit.TabIndex = 10;
+            this.Año2ButtonEdit.ButtonClick += new DevExpress.XtraEditors.Controls.ButtonPressedEventHandler(this.Año2ButtonEdit_ButtonClick);
+            // 
+            // LargeImageCollection
+            // 
+            this.LargeImageCollection.ImageSize = new System.Drawing.Size(32, 32);
+            this.LargeImageCollection.ImageStream = ((DevExpress.Utils.ImageCollectionStreamer)(resources.GetObject("LargeImageCollection.ImageStream")));
+            this.LargeImageCollection.Images.SetKeyName(0, "Save.png");
+            this.LargeImageCollection.Images.SetKeyName(1, "Excel.png");
+            this.LargeImageCollection.Images.SetKeyName(2, "Printer.png");
+            this.LargeImageCollection.Images.SetKeyName(3, "Search.png");
+            this.LargeImageCollection.Images.SetKeyName(4, "Filter.png");
+            this.LargeImageCollection.Images.SetKeyName(5, "1416879282_Mac_Chart-128.png");
+            this.LargeImageCollection.Images.SetKeyName(6, "1416982887_Calender_Month.png");
+            // 
+            // ResultpivotGridControl
+            // 
+            this.ResultpivotGridControl.Dock = System.Windows.Forms.DockStyle.Fill;
+            this.ResultpivotGridControl.Fields.AddRange(new DevExpress.XtraPivotGrid.PivotGridField[] {
+            this.AniopivotGridField,
+            this.MespivotGridField,
+            this.OrigenpivotGridField,
+            this.TipoComprobantepivotGridField,
+            this.AgrupacionpivotGridField,
+            this.ComprobantespivotGridField,
+            this.SubtotalpivotGridField,
+            this.IvapivotGridField,
+            this.TotalpivotGridField,
+            this.FuentepivotGridField});
+            this.ResultpivotGridControl.Location = new System.Drawing.Point(0, 36);
+            this.ResultpivotGridControl.Name = "ResultpivotGridControl";
+            this.ResultpivotGridControl.OptionsView.ShowColumnTotals = false;
+            this.ResultpivotGridControl.Size = new System.Drawing.Size(780, 381);
+            this.ResultpivotGridControl.TabIndex = 11;
+            this.ResultpivotGridControl.CustomDrawCell += new DevExpress.XtraPivotGrid.PivotCustomDrawCellEventHandler(this.ResultpivotGridControl_CustomDrawCell);
+            // 
+            // AniopivotGridField
+            // 
+            this.AniopivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.ColumnArea;
+            this.AniopivotGridField.AreaIndex = 0;
+            this.AniopivotGridField.Caption = "Año";
+            this.AniopivotGridField.FieldName = "Anio";
+            this.AniopivotGridField.Name = "AniopivotGridField";
+            this.AniopivotGridField.Options.AllowEdit = false;
+            this.AniopivotGridField.Options.ReadOnly = true;
+            // 
+            // MespivotGridField
+            // 
+            this.MespivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.ColumnArea;
+            this.MespivotGridField.AreaIndex = 1;
+            this.MespivotGridField.Caption = "Mes";
+            this.MespivotGridField.FieldName = "Mes";
+            this.MespivotGridField.Name = "MespivotGridField";
+            this.MespivotGridField.Options.AllowEdit = false;
+            this.MespivotGridField.Options.ReadOnly = true;
+            // 
+            // OrigenpivotGridField
+            // 
+            this.OrigenpivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.RowArea;
+            this.OrigenpivotGridField.AreaIndex = 0;
+            this.OrigenpivotGridField.Caption = "Origen";
+            this.OrigenpivotGridField.FieldName = "Origen";
+            this.OrigenpivotGridField.Name = "OrigenpivotGridField";
+            this.OrigenpivotGridField.Options.AllowEdit = false;
+            this.OrigenpivotGridField.Options.ReadOnly = true;
+            // 
+            // TipoComprobantepivotGridField
+            // 
+            this.TipoComprobantepivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.RowArea;
+            this.TipoComprobantepivotGridField.AreaIndex = 1;
+            this.TipoComprobantepivotGridField.Caption = "TipoComprobante";
+            this.TipoComprobantepivotGridField.FieldName = "TipoComprobante";
+            this.TipoComprobantepivotGridField.Name = "TipoComprobantepivotGridField";
+            this.TipoComprobantepivotGridField.Options.AllowEdit = false;
+            this.TipoComprobantepivotGridField.Options.ReadOnly = true;
+            // 
+            // AgrupacionpivotGridField
+            // 
+            this.AgrupacionpivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.RowArea;
+            this.AgrupacionpivotGridField.AreaIndex = 2;
+            this.AgrupacionpivotGridField.Caption = "Agrupación";
+            this.AgrupacionpivotGridField.FieldName = "Agrupacion";
+            this.AgrupacionpivotGridField.Name = "AgrupacionpivotGridField";
+            this.AgrupacionpivotGridField.Options.AllowEdit = false;
+            this.AgrupacionpivotGridField.Options.ReadOnly = true;
+            // 
+            // ComprobantespivotGridField
+            // 
+            this.ComprobantespivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.DataArea;
+            this.ComprobantespivotGridField.AreaIndex = 0;
+            this.ComprobantespivotGridField.Caption = "Comprobantes";
+            this.ComprobantespivotGridField.CellFormat.FormatString = "{0:N0}";
+            this.ComprobantespivotGridField.CellFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.ComprobantespivotGridField.FieldName = "Comprobantes";
+            this.ComprobantespivotGridField.Name = "ComprobantespivotGridField";
+            this.ComprobantespivotGridField.Options.AllowEdit = false;
+            this.ComprobantespivotGridField.Options.ReadOnly = true;
+            // 
+            // SubtotalpivotGridField
+            // 
+            this.SubtotalpivotGridField.AreaIndex = 0;
+            this.SubtotalpivotGridField.Caption = "SubTotal";
+            this.SubtotalpivotGridField.CellFormat.FormatString = "{0:c2}";
+            this.SubtotalpivotGridField.CellFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.SubtotalpivotGridField.FieldName = "SubTotal";
+            this.SubtotalpivotGridField.Name = "SubtotalpivotGridField";
+            // 
+            // IvapivotGridField
+            // 
+            this.IvapivotGridField.AreaIndex = 1;
+            this.IvapivotGridField.Caption = "IVA";
+            this.IvapivotGridField.CellFormat.FormatString = "{0:c2}";
+            this.IvapivotGridField.CellFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.IvapivotGridField.FieldName = "Iva";
+            this.IvapivotGridField.Name = "IvapivotGridField";
+            this.IvapivotGridField.Options.AllowEdit = false;
+            this.IvapivotGridField.Options.ReadOnly = true;
+            // 
+            // TotalpivotGridField
+            // 
+            this.TotalpivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.DataArea;
+            this.TotalpivotGridField.AreaIndex = 1;
+            this.TotalpivotGridField.Caption = "Total";
+            this.TotalpivotGridField.CellFormat.FormatString = "{0:c2}";
+            this.TotalpivotGridField.CellFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
+            this.TotalpivotGridField.FieldName = "Total";
+            this.TotalpivotGridField.Name = "TotalpivotGridField";
+            this.TotalpivotGridField.Options.AllowEdit = false;
+            this.TotalpivotGridField.Options.ReadOnly = true;
+            // 
+            // FuentepivotGridField
+            // 
+            this.FuentepivotGridField.Area = DevExpress.XtraPivotGrid.PivotArea.ColumnArea;
+            this.FuentepivotGridField.AreaIndex = 2;
+            this.FuentepivotGridField.Caption = "Fuente";
+            this.FuentepivotGridField.FieldName = "Fuente";
+            this.FuentepivotGridField.Name = "FuentepivotGridField";
+            this.FuentepivotGridField.Options.AllowEdit = false;
+            this.FuentepivotGridField.Options.ReadOnly = true;
+            // 
+            // panelControl1
+            // 
+            this.panelControl1.Controls.Add(this.OrigenlabelControl);
+            this.panelControl1.Controls.Add(this.labelControl1);
+            this.panelControl1.Controls.Add(this.Año2ButtonEdit);
+            this.panelControl1.Dock = System.Windows.Forms.DockStyle.Top;
+            this.panelControl1.Location = new System.Drawing.Point(0, 0);
+            this.panelControl1.Name = "panelControl1";
+            this.panelControl1.Size = new System.Drawing.Size(780, 36);
+            this.panelControl1.TabIndex = 12;
+            // 
+            // OrigenlabelControl
+            // 
+            this.OrigenlabelControl.Location = new System.Drawing.Point(278, 10);
+            this.OrigenlabelControl.Name = "OrigenlabelControl";
+            this.OrigenlabelControl.Size = new System.Drawing.Size(0, 13);
+            this.OrigenlabelControl.TabIndex = 11;
+            // 
+            // xANR100011
+            // 
+            this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
+            this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+            this.ClientSize = new System.Drawing.Size(780, 579);
+            this.Name = "xANR100011";
+            this.Text = "Resumen anual SAT";
+            this.Load += new System.EventHandler(this.xANR100010_Load);
+            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.xANR100011_FormClosing);
+            ((System.ComponentModel.ISupportInitialize)(this.RibbonControl)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ClientPanel)).EndInit();
+            this.ClientPanel.ResumeLayout(false);
+            ((System.ComponentModel.ISupportInitialize)(this.GeneralSmallImageCollection)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.RepositoryItemProgressBar1)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.repositoryItemButtonEdit1)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.Año2ButtonEdit.Properties)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.LargeImageCollection)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.ResultpivotGridControl)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.panelControl1)).EndInit();
+            this.panelControl1.ResumeLayout(false);
+            this.panelControl1.PerformLayout();
+            this.ResumeLayout(false);
+        }
+    }
+}

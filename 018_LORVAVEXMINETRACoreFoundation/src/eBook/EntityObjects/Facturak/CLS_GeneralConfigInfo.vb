@@ -1,0 +1,251 @@
+Imports System.IO
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.AccountsReceivable
+
+Namespace eBook.EntityObjects.Facturak
+    ''' <summary>
+    ''' General settings for electronic invoicing, one property per setting. Each property has a
+    ''' default and a matching FieldName constant for its column.
+    ''' </summary>
+    Public Class CLS_GeneralConfigInfo
+
+#Region " Constants "
+
+        ''' <summary>
+        ''' The numbers are not in version order (Version_3 is 1, Version_2_2 is 2), so compare
+        ''' members by name, never with &lt; or &gt;.
+        ''' </summary>
+        Public Enum eCFDVersion
+            Version_2_CFD_2010 = 0
+            Version_3_CFDI_PAC = 1
+            Version_2_2_CFD_2012 = 2
+            Version_3_2_CFDI_PAC_2012 = 3
+            Version_3_3_CFDI_PAC_2017 = 4
+        End Enum
+
+        Public Enum ePSECFDI
+            Edicom = 0
+            Konesh = 1
+            Ecodex = 2
+            SolucionFactible = 3
+            ComercioDigital = 4
+            FacturaInteligente = 5
+            FactureHoy = 6
+            InvoiceOne = 7
+        End Enum
+
+        Public Enum eTipoClientePago
+            DefaultC = 0
+            OASIS = 1
+            HoteleroGenerico = 2
+        End Enum
+
+        Public Enum eImportProcessPrefacturas
+            Ninguno = 0
+            Excel = 1
+            Galbedex_OnQ = 2
+            Micros_POS = 3
+            Navision_XML = 4
+        End Enum
+        Public Enum eImportProcessSortBy
+            RFC = 0
+            RazonSocial = 1
+            AñoMes = 2
+            Año = 3
+        End Enum
+
+        Public Enum eCxC_IdProcesoDeContabilizacion
+            CxC_FacturakStandard = 0
+            CxC_AsientoAldevia = 1
+            CxC_AsientoDorlaTix = 2
+        End Enum
+
+        Public Enum eFeedBackProcessValNet
+            None = 0
+            ValidaNet_To_MsDynamicsGP = 1
+        End Enum
+
+        ''' <summary>
+        ''' Each constant is the storage column name for the property of the same name. Most use
+        ''' NameOf, so renaming a constant renames its column. The literal values below keep column
+        ''' names that differ from the member name.
+        ''' </summary>
+        Public Class FieldName
+
+            ''' <summary>
+            ''' The Id column is "num_doc", not "Id"; do not switch this to NameOf.
+            ''' </summary>
+            Public Const Id As String = "num_doc"
+            Public Const CFDVersion As String = NameOf(CFDVersion)
+            ''' <summary>
+            ''' The column keeps the shorter name "FhaGenerarCFD" while the property is
+            ''' MostrarFhaGenerarCFD.
+            ''' </summary>
+            Public Const MostrarFhaGenerarCFD As String = "FhaGenerarCFD"
+            Public Const FechaContabilizacion As String = NameOf(FechaContabilizacion)
+            Public Const ModoAgenciasAuto As String = "AgenciasAuto"
+            Public Const PSECFDI As String = NameOf(PSECFDI)
+            Public Const CFDIEnProduccion As String = NameOf(CFDIEnProduccion)
+            Public Const UserName As String = NameOf(UserName)
+            Public Const Password As String = NameOf(Password)
+            Public Const ImportedDirectory As String = NameOf(ImportedDirectory)
+            Public Const OldDaysAllowedForImport As String = NameOf(OldDaysAllowedForImport)
+            Public Const AllowImportUnauthorized As String = NameOf(AllowImportUnauthorized)
+            Public Const ImportCFDIdentity As String = NameOf(ImportCFDIdentity)
+            Public Const SendCFDIToMinetra As String = NameOf(SendCFDIToMinetra)
+            Public Const ImportProcessPrefacturas As String = NameOf(ImportProcessPrefacturas)
+            Public Const ImportInputDirectory As String = NameOf(ImportInputDirectory)
+            Public Const ValidateforWebService As String = NameOf(ValidateforWebService)
+            Public Const NoDecimalesCFD As String = NameOf(NoDecimalesCFD)
+            Public Const IdIntegrador As String = NameOf(IdIntegrador)
+            Public Const ValidateXMLforWebService As String = NameOf(ValidateXMLforWebService)
+            Public Const CxCContabilizaAutomatica As String = NameOf(CxCContabilizaAutomatica)
+            Public Const HideExchangeRateXML As String = NameOf(HideExchangeRateXML)
+            Public Const RegimenFiscal As String = NameOf(RegimenFiscal)
+            Public Const Konesh_cuenta As String = NameOf(Konesh_cuenta)
+            Public Const Konesh_token As String = NameOf(Konesh_token)
+            Public Const Konesh_usuario As String = NameOf(Konesh_usuario)
+            Public Const Konesh_password As String = NameOf(Konesh_password)
+            Public Const IdVistaFacturasFijas As String = NameOf(IdVistaFacturasFijas)
+            Public Const IdZalrevikProject As String = NameOf(IdZalrevikProject)
+            Public Const IsDigitalizadorFacturak As String = NameOf(IsDigitalizadorFacturak)
+            Public Const IsDigitalizadorValidaNET As String = NameOf(IsDigitalizadorValidaNET)
+            Public Const IsAutomaticSending2Zalrevik As String = NameOf(IsAutomaticSending2Zalrevik)
+            Public Const ImportProcessSortBy As String = NameOf(ImportProcessSortBy)
+            Public Const SavePDFInDB As String = NameOf(SavePDFInDB)
+            Public Const FieldsOperation As String = NameOf(FieldsOperation)
+            Public Const IsPDFRequired As String = NameOf(IsPDFRequired)
+            Public Const FormatOutputName As String = NameOf(FormatOutputName)
+            Public Const IsAutoSendAcuse As String = NameOf(IsAutoSendAcuse)
+            Public Const SeEnviaAlGenerar As String = NameOf(SeEnviaAlGenerar)
+            Public Const SeImprimeAlGenerar As String = NameOf(SeImprimeAlGenerar)
+            Public Const IdProjectHistorial As String = NameOf(IdProjectHistorial)
+            Public Const CierreDiarioActivo As String = NameOf(CierreDiarioActivo)
+            Public Const ConservaNombreOriginal As String = NameOf(ConservaNombreOriginal)
+            Public Const SeEnviaCC As String = NameOf(SeEnviaCC)
+            Public Const ValInterna As String = NameOf(ValInterna)
+            Public Const ValidarSoloEnSAT As String = NameOf(ValidarSoloEnSAT)
+            Public Const IdSINFProject As String = NameOf(IdSINFProject)
+            Public Const CuentaPagoDefault As String = NameOf(CuentaPagoDefault)
+            Public Const ValListas As String = NameOf(ValListas)
+            ''' <summary>
+            ''' The constant is spelled feedBackprocess, but the column and the property are both
+            ''' "FeedBackProcess".
+            ''' </summary>
+            Public Const feedBackprocess As String = "FeedBackProcess"
+            Public Const SerieNCAnticipo As String = NameOf(SerieNCAnticipo)
+            Public Const AppendTaxAlways As String = NameOf(AppendTaxAlways)
+            Public Const GenericPDF As String = NameOf(GenericPDF)
+            Public Const idCxCProcesoDeContabilizacion As String = NameOf(idCxCProcesoDeContabilizacion)
+            Public Const SeriePAGDefault As String = NameOf(SeriePAGDefault)
+            Public Const TipoPagoClientes As String = NameOf(TipoPagoClientes)
+            Public Const CorreosPago As String = NameOf(CorreosPago)
+            Public Const PSECFDIconsultas As String = NameOf(PSECFDIconsultas)
+            Public Const CuentasPropinas As String = NameOf(CuentasPropinas)
+        End Class
+
+#End Region
+
+        Public Sub New()
+            Me.ValidarSoloEnSAT = True
+        End Sub
+
+#Region " Properties "
+
+        Public Property Id As Integer
+        ''' <summary>
+        ''' The default is the zero member of eCFDVersion.
+        ''' </summary>
+        Public Property CFDVersion As eCFDVersion = eCFDVersion.Version_2_CFD_2010
+        Public Property FechaContabilizacion As Boolean
+        Public Property MostrarFhaGenerarCFD As Boolean = False
+        Public Property ModoAgenciasAuto As Boolean = False
+        Public Property PSECFDI As ePSECFDI = ePSECFDI.Edicom
+        Public Property UserName As String = "usuario_demo"
+        Public Property Password As String = "<PASSWORD>"
+        Public Property CFDIEnProduccion As Boolean = False
+        ''' <summary>
+        ''' Environment.CurrentDirectory is read when each instance is created, so this default
+        ''' depends on the process working directory at that moment. ImportInputDirectory starts out
+        ''' as the same folder.
+        ''' </summary>
+        Public Property ImportedDirectory As String = IO.Path.Combine(Environment.CurrentDirectory, "Importaciones\Facturas")
+        Public Property OldDaysAllowedForImport As Integer = 30
+        Public Property AllowImportUnauthorized As Boolean = False
+        Public Property ImportCFDIdentity As Boolean = False
+        Public Property SendCFDIToMinetra As Boolean = True
+        ''' <summary>
+        ''' This is held as an Integer, not as eImportProcessPrefacturas. 0 matches Ninguno, and
+        ''' values outside the enum are not rejected here.
+        ''' </summary>
+        Public Property ImportProcessPrefacturas As Integer = 0
+        Public Property ImportInputDirectory As String = IO.Path.Combine(Environment.CurrentDirectory, "Importaciones\Facturas")
+        Public Property ValidateforWebService As Boolean = True
+        Public Property ValidateXMLforWebService As Boolean = True
+        Public Property NoDecimalesCFD As Integer = 2
+        ''' <summary>
+        ''' The default is the value Codifica_ returns for this text when the object is constructed,
+        ''' not the text itself.
+        ''' </summary>
+        Public Property IdIntegrador As String = LORVAVEX.EVRERA.Funciones.Codifica_("<INTEGRATOR_ID>")
+        Public Property CxCContabilizaAutomatica As Boolean = False
+        Public Property HideExchangeRateXML As Boolean = False
+        Public Property RegimenFiscal As String = String.Empty
+        ''' <summary>
+        ''' As with IdIntegrador, these four defaults hold what Codifica_ returns, computed once per
+        ''' instance.
+        ''' </summary>
+        Public Property Konesh_cuenta As String = LORVAVEX.EVRERA.Funciones.Codifica_("<KONESH_ACCOUNT>")
+        Public Property Konesh_token As String = LORVAVEX.EVRERA.Funciones.Codifica_("<KONESH_TOKEN>")
+        Public Property Konesh_usuario As String = LORVAVEX.EVRERA.Funciones.Codifica_("cuenta@empresa.example")
+        Public Property Konesh_password As String = LORVAVEX.EVRERA.Funciones.Codifica_("<KONESH_PASSWORD>")
+        Public Property IdVistaFacturasFijas As Integer = 0
+        Public Property IdZalrevikProject As Integer = 0
+        Public Property IsDigitalizadorFacturak As Boolean = False
+        Public Property IsDigitalizadorValidaNET As Boolean = False
+        Public Property IsAutomaticSending2Zalrevik As Boolean = False
+        ''' <summary>
+        ''' Integer form of eImportProcessSortBy. The default 0 matches RFC.
+        ''' </summary>
+        Public Property ImportProcessSortBy As Integer = 0
+        Public Property SavePDFInDB As Boolean = False
+        Public Property FieldsOperation As String = String.Empty
+        Public Property IsPDFRequired As Boolean = False
+        Public Property FormatOutputName As String = String.Empty
+        Public Property IsAutoSendAcuse As Boolean = False
+        Public Property SeEnviaAlGenerar As Boolean = False
+        Public Property SeImprimeAlGenerar As Boolean = False
+        Public Property CierreDiarioActivo As Boolean = False
+        Public Property IdProjectHistorial As Integer = 0
+        Public Property ConservaNombreOriginal As Boolean = False
+        Public Property SeEnviaCC As Boolean = False
+        Public Property ValInterna As String = String.Empty
+        Public Property ValidarSoloEnSAT As Boolean = True
+        Public Property IdSINFProject As Integer = 0
+        Public Property CuentaPagoDefault As String = String.Empty
+        Public Property ValListas As String = String.Empty
+        ''' <summary>
+        ''' Typed as the enum, unlike the Integer-backed import and accounting settings above.
+        ''' </summary>
+        Public Property FeedBackProcess As eFeedBackProcessValNet = eFeedBackProcessValNet.None
+        Public Property SerieNCAnticipo As String = String.Empty
+        Public Property AppendTaxAlways As Boolean = True
+        Public Property GenericPDF As Boolean = False
+        ''' <summary>
+        ''' Integer form of eCxC_IdProcesoDeContabilizacion. The default 0 matches
+        ''' CxC_FacturakStandard.
+        ''' </summary>
+        Public Property idCxCProcesoDeContabilizacion As Integer = 0
+        Public Property SeriePAGDefault As String = NameOf(SeriePAGDefault)
+        Public Property TipoPagoClientes As eTipoClientePago = eTipoClientePago.DefaultC
+        Public Property CorreosPago As String = String.Empty
+        ''' <summary>
+        ''' This property has no initializer, so it starts as the enum's zero member, which is the
+        ''' same value as PSECFDI's default.
+        ''' </summary>
+        Public Property PSECFDIconsultas As ePSECFDI
+        Public Property CuentasPropinas As String = String.Empty
+#End Region
+
+
+    End Class
+End Namespace

@@ -1,0 +1,68 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+
+Namespace eBook.BusinessLayer
+    ''' <summary>
+    ''' Catalogue "RH_ProfDom_Sist" with two mandatory string columns of up to 50 characters:
+    ''' Carrera, then Profesores. The name appears in three places that must match.
+    ''' </summary>
+    Public Class CLS_RH_PROF_DOMICILIO : Inherits CLS_InternalBook
+        Public Const m_BookName As String = "RH_ProfDom_Sist"
+
+        Public Overloads Shared Function getBookName() As String
+            Return "RH_ProfDom_Sist"
+        End Function
+
+        'Properites
+        Public Overloads Overrides ReadOnly Property BookName() As String
+            Get
+                Return "RH_ProfDom_Sist"
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Returns a new collection on every call. Carrera gets tab order 0 and Profesores gets 4.
+        ''' </summary>
+        Public Overloads Shared Function GetTemplateFieldStruct() As CLS_Template_Field_Collection
+            Try
+                Dim _oFieFKTpoMovInvXAlm As New CLS_Template_Field_Collection
+                Dim _oFieldStructure As CLS_Template_Fields
+
+                _oFieldStructure = New CLS_Template_Fields
+                _oFieldStructure.Coord_X = 5
+                _oFieldStructure.Coord_Y = 5
+                _oFieldStructure.Description = "Carrera"
+                _oFieldStructure.FieldName = "Carrera"
+                _oFieldStructure.FieldType = TypeCode.String
+                _oFieldStructure.isMandatory = True
+                _oFieldStructure.Length = 50
+                _oFieldStructure.Letter = String.Empty
+                _oFieldStructure.Read_Only = False
+                _oFieldStructure.SectionType = "E"c
+                _oFieldStructure.TabIndex = 0
+                _oFieFKTpoMovInvXAlm.Add(_oFieldStructure)
+
+                _oFieldStructure = New CLS_Template_Fields
+                _oFieldStructure.Coord_X = 5
+                _oFieldStructure.Coord_Y = 25
+                _oFieldStructure.Description = "Profesores"
+                _oFieldStructure.FieldName = "Profesores"
+                _oFieldStructure.FieldType = TypeCode.String
+                _oFieldStructure.isMandatory = True
+                _oFieldStructure.Length = 50
+                _oFieldStructure.Letter = String.Empty
+                _oFieldStructure.Read_Only = False
+                _oFieldStructure.SectionType = "E"c
+                _oFieldStructure.TabIndex = 4
+                _oFieFKTpoMovInvXAlm.Add(_oFieldStructure)
+
+                Return _oFieFKTpoMovInvXAlm
+
+            Catch ex As Exception
+                ' Logs to the console and throws again, so no partial collection is returned.
+                Console.WriteLine("Error al obtener la definición de las columnas del catalogo: " & ex.Message)
+                Throw ex
+            End Try
+        End Function
+
+    End Class
+End Namespace

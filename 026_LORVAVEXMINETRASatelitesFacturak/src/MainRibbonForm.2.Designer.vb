@@ -1,0 +1,43 @@
+Partial Public NotInheritable Class MainRibbonForm
+    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
+
+    Friend WithEvents ButtonT As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonU As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonV As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonW As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonX As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonY As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonZ As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonAa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonBa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonCa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonDa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonEa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents SubItemB As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents ButtonFa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents SubItemC As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents SubItemD As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents SubItemE As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents SubItemF As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents SubItemG As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents SubItemH As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents SubItemI As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents ButtonGa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents SubItemJ As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents SubItemK As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents ButtonHa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonIa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonJa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonKa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonLa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonMa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonNa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonOa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonPa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonQa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonRa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonSa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonTa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonUa As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ButtonVa As DevExpress.XtraBars.BarButtonItem
+End Class

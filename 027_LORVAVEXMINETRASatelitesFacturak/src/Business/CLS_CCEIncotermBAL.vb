@@ -1,0 +1,256 @@
+Option Strict On
+Option Explicit On
+
+Imports System.IO
+Imports System.Text
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Imports LORVAVEX.EVRERA.BusinessLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
+
+Namespace Business
+    ''' <summary>
+    ''' Business side of the Incoterm catalog. Code lookups go through CLS_CCEIncotermDAL, and a
+    ''' copy is cached for later lookups.
+    ''' </summary>
+    Public Class CLS_CCEIncotermBAL
+
+#Region " Version "
+
+        Public Const m_Version As String = "4.4.5.9"
+
+#End Region
+
+#Region " Private Consts "
+
+        ''' <summary>
+        ''' Must stay equal to the Name and HeaderTableName text in GetBookStructure, which repeat
+        ''' the literal instead of using this constant.
+        ''' </summary>
+        Public Const m_BookName As String = "CCEIncoterm"
+
+#End Region
+
+#Region " Variables "
+
+        Private m_dal As CLS_CCEIncotermDAL
+        ''' <summary>
+        ''' Stays Nothing until the first ExisteEnCatalogo call loads it.
+        ''' </summary>
+        Private m_dtCatalogo As DataTable
+
+#End Region
+
+#Region " Constructors "
+
+        Public Sub New()
+            m_dal = New CLS_CCEIncotermDAL
+        End Sub
+
+#End Region
+
+#Region " Private Methods "
+
+#Region " Catalogos "
+
+        Public Function ExisteEnCatalogo(ClaveIncoterm As String) As Boolean
+            ' The catalog is fetched again whenever the cache is missing or has no rows, so an
+            ' empty catalog is re-read on every call.
+            If m_dtCatalogo Is Nothing OrElse m_dtCatalogo.Rows.Count <= 0 Then
+                m_dtCatalogo = m_dal.GetCatalogo
+            End If
+            ' Single quotes are doubled so the code stays inside the quoted filter literal; D'X is
+            ' written as 'D''X'.
+            Dim colDR As DataRow() = m_dtCatalogo.Select(String.Format("{1}='{0}'", Replace(ClaveIncoterm, "'", "''"), Constantes.ClaveIncoterm), String.Empty, DataViewRowState.CurrentRows)
+
+            Return (Not colDR Is Nothing AndAlso colDR.Length > 0)
+        End Function
+
+#End Region
+
+#Region " GetTemplateFieldCollection "
+
+        ''' <summary>
+        ''' The key comes first (row 5, tab 5) and the description below it (row 25, tab 10).
+        ''' TabIndex sets the entry order.
+        ''' </summary>
+        Public Overridable Function GetTemplateFieldCollection() As CLS_Template_Field_Collection
+            Try
+                Dim colFields As New CLS_Template_Field_Collection
+                Dim fldHeader As New CLS_Template_Fields
+
+                ' Header
+                fldHeader = New CLS_Template_Fields
+                With fldHeader
+                    .Coord_X = 5
+                    .Coord_Y = 5
+                    .Description = Constantes.ClaveIncoterm
+                    .FieldName = Constantes.ClaveIncoterm
+                    .FieldType = Constantes.FieldTypeText
+                    .Hide = False
+                    .Length = 50
+                    .Letter = String.Empty
+                    .Read_Only = False
+                    .SectionType = "E"c
+                    .TabIndex = 5
+                    .Width = 112
+                    .ActualizaChecka = True
+                End With
+                colFields.Add(fldHeader)
+
+                Dim fldF As New CLS_Template_Fields
+                ' Description
+                With fldF
+                    .Coord_X = 5
+                    .Coord_Y = 25
+                    .Description = Constantes.Descripcion
+                    .FieldName = Constantes.Descripcion
+                    .FieldType = Constantes.FieldTypeMemo
+                    .Hide = False
+                    .Length = 500
+                    .Letter = String.Empty
+                    .Read_Only = False
+                    .SectionType = "E"c
+                    .TabIndex = 10
+                    .Width = 112
+                    .ActualizaChecka = True
+                End With
+                colFields.Add(fldF)
+
+
+                Return colFields
+            Catch ex As Exception
+                Throw New Exception(ex.Message)
+            End Try
+        End Function
+
+#End Region
+
+#Region " GetBookStructure "
+
+        Public Overridable Function GetBookStructure(AssemblyName As String) As CLS_BookStructure
+            Dim objReturnValue As CLS_BookStructure = Nothing
+            Try
+
+                ' Constructor
+                Dim objBookInfo As New CLS_BookInfo
+                ' Setting
+                With objBookInfo
+                    .Description = "Incoterm"
+                    .IsForModule = True
+                    .Name = "CCEIncoterm"
+                    .HeaderTableName = "CCEIncoterm"
+                End With
+                'Constructor de un nuevo Template
+                Dim objTemplate As New CLS_Template
+                With objTemplate
+                    .Description = "CCEIncoterm"
+                    .Fields = Me.GetTemplateFieldCollection
+                    .Version = "003.000.000"
+                End With
+
+                ' Constructor de Estructura de Libro
+                objReturnValue = New CLS_BookStructure(AssemblyName, _
+                                                       objBookInfo, _
+                                                       "LORVAVEX", _
+                                                       objTemplate)
+            Catch ex As Exception
+                ' Adds the method name to the message and keeps the original as the inner
+                ' exception.
+                Throw New Exception(String.Format("Metodo: BAL GetBookStructure. Mensaje: {0}", ex.Message), ex)
+            End Try
+            Return objReturnValue
+        End Function
+
+#End Region
+
+#End Region
+
+#Region " Public Methods "
+
+#Region " VerifyData "
+
+        ''' <summary>
+        ''' Always reads the built-in spreadsheet, never the downloaded one.
+        ''' </summary>
+        Public Function VerifyData() As Boolean
+            Dim fileNamePartial As String = "cce_incoterm.xlsx"
+            Dim filename As String = Path.Combine(Environment.CurrentDirectory, fileNamePartial)
+
+            CLS_FileAccess.WriteFile(filename, My.Resources.cce_incoterm)
+
+            Dim ds As DataSet = CLS_Excel.GetExcelDataXLSX(filename)
+            ' The temporary file is removed right after reading, so each call writes it again.
+            If File.Exists(filename) Then
+                File.Delete(filename)
+            End If
+
+            ' A missing, empty or unreadable first sheet leaves the stored catalog untouched.
+            If Not ds Is Nothing AndAlso ds.Tables.Count > 0 AndAlso Not ds.Tables(0) Is Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
+                Dim dt As DataTable = ds.Tables(0)
+
+                m_dal.VerifyData(dt)
+            End If
+        End Function
+
+#End Region
+
+#Region " GetXMLData "
+
+        Public Function GetData() As DataTable
+            Dim fileName As String
+            Dim fileNamePartial As String = "cce_incoterm.xlsx"
+            ' Same file path as VerifyData, under the current directory.
+            fileName = Path.Combine(Environment.CurrentDirectory, fileNamePartial)
+            Dim source As New StringBuilder
+            source.AppendFormat("{0}{1}", "", fileNamePartial)
+            Dim wUp As System.Net.WebClient = New System.Net.WebClient()
+            Dim copyOK As Boolean = False
+            ' Any download failure is swallowed. copyOK then stays False and the built-in
+            ' spreadsheet is used instead.
+            Try
+                wUp.DownloadFile(New Uri(source.ToString), fileName)
+                copyOK = True
+            Catch
+            End Try
+            If Not copyOK Then
+                ' Si no hay conexión a la la red, se copia el archivo de los recursos
+                CLS_FileAccess.WriteFile(fileName, My.Resources.cce_incoterm)
+            End If
+
+            Dim ds As DataSet = CLS_Excel.GetExcelDataXLSX(fileName)
+            If File.Exists(fileName) Then
+                File.Delete(fileName)
+            End If
+            ' Only the first sheet of the workbook is returned.
+            Return ds.Tables(0)
+        End Function
+
+#End Region
+
+#End Region
+
+#Region " Functions "
+
+        ''' <summary>
+        ''' Does nothing unless the foreign-trade book exists, because the help list hangs off that
+        ''' book.
+        ''' </summary>
+        Sub GetOrCreateCCEIncotermAyuda()
+            Dim objBook As New CLS_Book
+            Dim book As CLS_Book = objBook.GetBook(CLS_ComercioExteriorBAL.BookName)
+            If book Is Nothing Then
+                Exit Sub
+            End If
+
+            Dim tf As New CLS_Template_Fields
+            Dim objDALHelp As New CLS_CCEIncotermDAL
+
+            objDALHelp.GetCCEIncotermHelp()
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace

@@ -1,0 +1,276 @@
+Option Strict On
+Option Explicit On
+
+Imports System.IO
+Imports System.Text
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Imports LORVAVEX.EVRERA.BusinessLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
+
+Namespace Business
+    ''' <summary>
+    ''' Business side of the locality catalog. Lookups go through CLS_CCELocalidadDAL, and the
+    ''' loaded table is cached here.
+    ''' </summary>
+    Public Class CLS_CCELocalidadBAL
+
+#Region " Version "
+
+        Public Const m_Version As String = "4.4.5.9"
+
+#End Region
+
+#Region " Private Consts "
+
+        ''' <summary>
+        ''' Must stay equal to the Name, HeaderTableName and Description text in GetBookStructure,
+        ''' which repeat the literal.
+        ''' </summary>
+        Public Const m_BookName As String = "CCELocalidad"
+
+#End Region
+
+#Region " Variables "
+
+        Private m_dal As CLS_CCELocalidadDAL
+        ''' <summary>
+        ''' Stays Nothing until the first ExisteEnCatalogo call loads it.
+        ''' </summary>
+        Private m_dtCatalogo As DataTable
+
+#End Region
+
+#Region " Constructors "
+
+        Public Sub New()
+            m_dal = New CLS_CCELocalidadDAL
+        End Sub
+
+#End Region
+
+#Region " Private Methods "
+
+#Region " Catalogos "
+
+        Public Function ExisteEnCatalogo(ClaveLocalidad As String) As Boolean
+            ' The catalog is fetched again whenever the cache is missing or holds no rows, so an
+            ' empty catalog is re-read on each lookup.
+            If m_dtCatalogo Is Nothing OrElse m_dtCatalogo.Rows.Count <= 0 Then
+                m_dtCatalogo = m_dal.GetCatalogo
+            End If
+            ' Single quotes are doubled so a code cannot end the quoted filter literal early; D'X
+            ' becomes 'D''X'.
+            Dim colDR As DataRow() = m_dtCatalogo.Select(String.Format("{1}='{0}'", Replace(ClaveLocalidad, "'", "''"), Constantes.ClaveLocalidad), String.Empty, DataViewRowState.CurrentRows)
+
+            Return (Not colDR Is Nothing AndAlso colDR.Length > 0)
+        End Function
+
+#End Region
+
+#Region " GetTemplateFieldCollection "
+
+        ''' <summary>
+        ''' Three fields, in this order: key, state, description. The key is a 50-character text
+        ''' field and the other two are 500-character memo fields.
+        ''' </summary>
+        Public Overridable Function GetTemplateFieldCollection() As CLS_Template_Field_Collection
+            Try
+                Dim colFields As New CLS_Template_Field_Collection
+                Dim fldHeader As New CLS_Template_Fields
+
+                ' Header
+                fldHeader = New CLS_Template_Fields
+                With fldHeader
+                    .Coord_X = 5
+                    .Coord_Y = 5
+                    .Description = Constantes.ClaveLocalidad
+                    .FieldName = Constantes.ClaveLocalidad
+                    .FieldType = Constantes.FieldTypeText
+                    .Hide = False
+                    .Length = 50
+                    .Letter = String.Empty
+                    .Read_Only = False
+                    .SectionType = "E"c
+                    .TabIndex = 5
+                    .Width = 112
+                    .ActualizaChecka = True
+                End With
+                colFields.Add(fldHeader)
+
+                Dim fldF As New CLS_Template_Fields
+                ' Estado
+                With fldF
+                    .Coord_X = 5
+                    .Coord_Y = 25
+                    .Description = Constantes.Estado
+                    .FieldName = Constantes.Estado
+                    .FieldType = Constantes.FieldTypeMemo
+                    .Hide = False
+                    .Length = 500
+                    .Letter = String.Empty
+                    .Read_Only = False
+                    .SectionType = "E"c
+                    .TabIndex = 10
+                    .Width = 112
+                    .ActualizaChecka = True
+                End With
+                colFields.Add(fldF)
+
+                ' Description
+                fldF = New CLS_Template_Fields
+                With fldF
+                    .Coord_X = 5
+                    .Coord_Y = 25
+                    .Description = Constantes.Descripcion
+                    .FieldName = Constantes.Descripcion
+                    .FieldType = Constantes.FieldTypeMemo
+                    .Hide = False
+                    .Length = 500
+                    .Letter = String.Empty
+                    .Read_Only = False
+                    .SectionType = "E"c
+                    .TabIndex = 10
+                    .Width = 112
+                    .ActualizaChecka = True
+                End With
+                colFields.Add(fldF)
+
+                Return colFields
+            Catch ex As Exception
+                Throw New Exception(ex.Message)
+            End Try
+        End Function
+
+#End Region
+
+#Region " GetBookStructure "
+
+        Public Overridable Function GetBookStructure(AssemblyName As String) As CLS_BookStructure
+            Dim objReturnValue As CLS_BookStructure = Nothing
+            Try
+
+                ' Constructor
+                Dim objBookInfo As New CLS_BookInfo
+                ' Setting
+                With objBookInfo
+                    .Description = "CCELocalidad"
+                    .IsForModule = True
+                    .Name = "CCELocalidad"
+                    .HeaderTableName = "CCELocalidad"
+                End With
+                'Constructor de un nuevo Template
+                Dim objTemplate As New CLS_Template
+                With objTemplate
+                    .Description = "CCELocalidad"
+                    .Fields = Me.GetTemplateFieldCollection
+                    .Version = "003.000.000"
+                End With
+
+                ' Constructor de Estructura de Libro
+                objReturnValue = New CLS_BookStructure(AssemblyName, _
+                                                       objBookInfo, _
+                                                       "LORVAVEX", _
+                                                       objTemplate)
+            Catch ex As Exception
+                ' Adds the method name to the message and keeps the original exception as the
+                ' inner exception.
+                Throw New Exception(String.Format("Metodo: BAL GetBookStructure. Mensaje: {0}", ex.Message), ex)
+            End Try
+            Return objReturnValue
+        End Function
+
+#End Region
+
+#End Region
+
+#Region " Public Methods "
+
+#Region " VerifyData "
+
+        ''' <summary>
+        ''' Always uses the built-in spreadsheet resource, never a downloaded copy.
+        ''' </summary>
+        Public Function VerifyData() As Boolean
+            Dim fileNamePartial As String = "cce_localidad.xlsx"
+            Dim filename As String = Path.Combine(Environment.CurrentDirectory, fileNamePartial)
+
+            CLS_FileAccess.WriteFile(filename, My.Resources.cce_localidad)
+
+            Dim ds As DataSet = CLS_Excel.GetExcelDataXLSX(filename)
+            ' The temporary file is deleted once read, so the next call writes it again.
+            If File.Exists(filename) Then
+                File.Delete(filename)
+            End If
+
+            ' Rows reach the data layer only when the first sheet has at least one row. Otherwise
+            ' the stored catalog is left as it is.
+            If Not ds Is Nothing AndAlso ds.Tables.Count > 0 AndAlso Not ds.Tables(0) Is Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
+                Dim dt As DataTable = ds.Tables(0)
+
+                m_dal.VerifyData(dt)
+            End If
+        End Function
+
+#End Region
+
+#Region " GetXMLData "
+
+        Public Function GetData() As DataTable
+            Dim fileName As String
+            Dim fileNamePartial As String = "cce_localidad.xlsx"
+            ' Same path as VerifyData, under the current directory.
+            fileName = Path.Combine(Environment.CurrentDirectory, fileNamePartial)
+            Dim source As New StringBuilder
+            source.AppendFormat("{0}{1}", "", fileNamePartial)
+            Dim wUp As System.Net.WebClient = New System.Net.WebClient()
+            Dim copyOK As Boolean = False
+            ' Every download error is swallowed. copyOK stays False and the built-in spreadsheet
+            ' is written instead.
+            Try
+                wUp.DownloadFile(New Uri(source.ToString), fileName)
+                copyOK = True
+            Catch
+            End Try
+            If Not copyOK Then
+                ' Si no hay conexión a la la red, se copia el archivo de los recursos
+                CLS_FileAccess.WriteFile(fileName, My.Resources.cce_localidad)
+            End If
+
+            Dim ds As DataSet = CLS_Excel.GetExcelDataXLSX(fileName)
+            If File.Exists(fileName) Then
+                File.Delete(fileName)
+            End If
+            ' Only the first sheet of the workbook is returned.
+            Return ds.Tables(0)
+        End Function
+
+#End Region
+
+#End Region
+
+#Region " Functions "
+
+        ''' <summary>
+        ''' Returns quietly when the foreign-trade book is missing, because the help list is built
+        ''' only for that book.
+        ''' </summary>
+        Sub GetOrCreateCCELocalidadAyuda()
+            Dim objBook As New CLS_Book
+            Dim book As CLS_Book = objBook.GetBook(CLS_ComercioExteriorBAL.BookName)
+            If book Is Nothing Then
+                Exit Sub
+            End If
+
+            Dim tf As New CLS_Template_Fields
+            Dim objDALHelp As New CLS_CCELocalidadDAL
+
+            objDALHelp.GetCCELocalidadHelp()
+        End Sub
+
+#End Region
+
+
+    End Class
+End Namespace

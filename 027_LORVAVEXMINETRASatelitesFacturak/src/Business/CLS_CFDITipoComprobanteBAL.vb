@@ -1,0 +1,173 @@
+Imports System.Windows.Forms
+Imports System.Data.SqlClient
+Imports System.Data.OleDb
+Imports System.IO
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Imports LORVAVEX.MINETRA.CoreFoundation.Common
+Imports LORVAVEX.EVRERA.BusinessLayer
+Imports LORVAVEX.EVRERA.DataLayer
+Imports LORVAVEX.EVRERA.EntityObjects
+Namespace Business
+
+	Public Class CLS_CFDITipoComprobanteBAL
+
+
+		Public Const m_Version As String = "4.4.5.9"
+		Public Const m_BookName As String = "CFDITipoComprobante"
+		Private mDAL As CLS_CFDITipoComprobanteDAL
+		Private mCatalogoOffLine As DataTable
+
+		Public Sub New()
+			mDAL = New CLS_CFDITipoComprobanteDAL
+		End Sub
+
+		Public Function ExisteEnCatalogo(ByVal ClaveTipoComprobante As String) As Boolean
+			' The catalog is loaded once per instance and reused. An empty catalog counts as not
+			' loaded and is fetched again on each call.
+			If mCatalogoOffLine Is Nothing OrElse mCatalogoOffLine.Rows.Count <= 0 Then
+				mCatalogoOffLine = mDAL.GetCatalogo()
+			End If
+
+			' The key is quoted here, so it is compared as text. Only rows whose document type is
+			' Comprobante count.
+			Dim res As DataRow() = mCatalogoOffLine.Select(String.Format("CFDITC_ClaveTipoComprobante = '{0}' AND CFDITC_TipoDocumento = '{1}'", ClaveTipoComprobante, CFDITipoDocumento_2022.Comprobante), String.Empty, DataViewRowState.CurrentRows)
+			Return res IsNot Nothing AndAlso res.Length > 0
+		End Function
+
+
+		Public Overridable Function GetTemplateFieldCollection() As CLS_Template_Field_Collection
+			Try
+				Dim RetTemplateFieldCollection As New CLS_Template_Field_Collection
+
+				Dim oTemplateField As New CLS_Template_Fields
+				oTemplateField = New CLS_Template_Fields
+
+				oTemplateField.Coord_X = 5
+				oTemplateField.Coord_Y = 5
+				oTemplateField.Description = "Descripcion"
+				oTemplateField.FieldName = "CFDITC_Descripcion"
+				oTemplateField.FieldType = "C"
+				oTemplateField.Hide = False
+				oTemplateField.Length = 50
+				oTemplateField.Letter = String.Empty
+				oTemplateField.Read_Only = False
+				oTemplateField.SectionType = "E"c
+				oTemplateField.TabIndex = 5
+				oTemplateField.Width = 112
+				oTemplateField.ActualizaChecka = True
+				RetTemplateFieldCollection.Add(oTemplateField)
+
+				oTemplateField = New CLS_Template_Fields
+				oTemplateField.Coord_X = 5
+				' A Y of 25 puts the code field below the description at 5, and tab index 10 makes
+				' it come after the description's 5.
+				oTemplateField.Coord_Y = 25
+				oTemplateField.Description = "Codigo Tipo Comprobante"
+				oTemplateField.FieldName = "CFDITC_Id"
+				oTemplateField.FieldType = "C"
+				oTemplateField.Hide = False
+				oTemplateField.Length = 100
+				oTemplateField.Letter = String.Empty
+				oTemplateField.Read_Only = False
+				oTemplateField.SectionType = "E"c
+				oTemplateField.TabIndex = 10
+				oTemplateField.Width = 112
+				oTemplateField.ActualizaChecka = True
+				RetTemplateFieldCollection.Add(oTemplateField)
+
+				Return RetTemplateFieldCollection
+			Catch ex As Exception
+				Throw New Exception(ex.Message)
+			End Try
+		End Function
+
+		Public Overridable Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
+			Try
+				Dim RetBookStructure As CLS_BookStructure = Nothing
+
+				Dim book As New CLS_BookInfo
+				book.Description = "Tipo de Comprobante"
+				book.IsForModule = True
+
+				' The names derive from m_BookName, for example "Book_CFDITipoComprobante" for
+				' book and header table and "Module_CFDITipoComprobante" for the module.
+				book.Name = "Book_" + m_BookName
+				book.HeaderTableName = "Book_" + m_BookName
+
+				Dim template As New CLS_Template
+				template.Description = "Book_" + m_BookName
+				template.Fields = GetTemplateFieldCollection()
+				template.Version = "Template_" + m_BookName
+				RetBookStructure = New CLS_BookStructure(AssemblyName, book, "Module_" + m_BookName, template)
+
+				Return RetBookStructure
+			Catch ex As Exception
+				Throw New Exception(String.Format("No se pudo cargar la estructura del libro para el Catálogo '{0}'", ex.Message), ex)
+			End Try
+		End Function
+
+
+		Public Function VerifyData() As Boolean
+			Dim file As String
+			file = IO.Path.Combine(System.Environment.CurrentDirectory, "CFDITC_Descripcion 3.3.xlsx")
+
+			' Only the built-in copy is used here; the server is never asked, and the file name
+			' matches the one GetData uses.
+			CLS_FileAccess.WriteFile(file, GetCatalogoTipoComprobanteXlsx())
+
+			Dim ds As DataSet = CLS_Excel.GetExcelDataXLSX(file)
+			If IO.File.Exists(file) Then
+				IO.File.Delete(file)
+			End If
+
+			' No table or no rows means no sync, so the data layer only ever receives a non-empty
+			' table.
+			If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
+				Dim dt As DataTable = ds.Tables(0)
+				mDAL.VerifyData(dt)
+			End If
+
+		End Function
+		Public Function GetData() As DataTable
+
+			Dim DestinationFolder As String
+			Dim SourceFile As String
+			SourceFile = "CFDITC_Descripcion 3.3.xlsx"
+			DestinationFolder = IO.Path.Combine(System.Environment.CurrentDirectory, SourceFile)
+
+			Dim link As String
+			link = String.Format("{0}/portal_catalogos.aspx?file={1}", C_SITE_REPORT, SourceFile)
+
+			Dim wcDescarga As New System.Net.WebClient
+			Dim LogDescarga As Boolean
+			LogDescarga = False
+			Try
+				' A failed download is ignored and the built-in copy below is used instead, so the
+				' result never shows which source it came from.
+				wcDescarga.DownloadFile(New System.Uri(link), DestinationFolder)
+				LogDescarga = True
+			Catch ex As Exception
+			End Try
+
+			If LogDescarga = False Then
+				CLS_FileAccess.WriteFile(DestinationFolder, GetCatalogoTipoComprobanteXlsx())
+			End If
+
+			' The data is read into memory before the temporary file in the working directory is
+			' deleted.
+			Dim ds As DataSet = CLS_Excel.GetExcelDataXLSX(DestinationFolder)
+			If IO.File.Exists(DestinationFolder) Then
+				IO.File.Delete(DestinationFolder)
+			End If
+
+			Return ds.Tables(0)
+
+		End Function
+
+
+	End Class
+End Namespace

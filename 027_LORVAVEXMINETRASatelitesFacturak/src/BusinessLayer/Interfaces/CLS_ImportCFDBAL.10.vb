@@ -1,0 +1,298 @@
+Imports System.Net
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CFDv33
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CFDv33
+Imports LORVAVEX.EVRERA.GLOBAL
+Imports UTILS = LORVAVEX.EVRERA.UTILS
+
+Namespace BusinessLayer.Interfaces
+    Partial Public Class CLS_ImportCFDBAL
+
+        Private et As LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_ImportCFDXMLDAO
+
+#Region "Methods: Implementation"
+
+        ''' <summary>
+        ''' Delegates directly to the data layer; the return value is whatever count it reports.
+        ''' </summary>
+        Public Function Update() As Integer
+            Return Me.et.Update()
+        End Function
+
+        Public Function UpdateOnly() As Integer
+            Return Me.et.UpdateOnly()
+        End Function
+
+#End Region
+
+#Region "Methods: Emails"
+
+        ''' <summary>
+        '''  Construye el Body del correo a enviar
+        ''' </summary>
+        Public Function CreateHTMLResultBody(
+            ByVal Rows() As DataRow) As String
+
+            Dim HTMLBody As String = Nothing
+            Try
+
+
+                Dim cAdmin As New CLS_SerieBAL With {.ConnectionString = Me.ConnectionString}
+
+
+                Dim serieInfo As New CLS_SerieInfo()
+                Dim operacionBAL As New CLS_OperacionBAL With {.ConnectionString = Me.ConnectionString}
+
+
+                ' The serie is read once before the loop and reused for every row lookup.
+                serieInfo = cAdmin.GetSeriesBySerie(Const_Serie_SolicitudFolio)
+                Dim operacionInfo As CLS_OperacionInfo = Nothing
+                Dim sBody As String = String.Empty
+
+                'custom template for carta porte
+                If CONFIG.LicenseSerial = Const_CartaPorteVersion Then Me.d = True
+
+                For Each itmRow As DataRow In Rows
+
+                    ' Payment data is looked up only for rows whose detail folio is not blank.
+                    Dim _QueryFolio As String = itmRow.Item(Const_Campo_FolioDetalles).ToString().Trim()
+
+                    If Not String.IsNullOrEmpty(_QueryFolio) Then
+
+                        operacionInfo = New CLS_OperacionInfo
+
+                        operacionInfo = operacionBAL.GetOperacionPolizaCXCByUUID(serieInfo, _QueryFolio)
+
+                    End If
+
+
+                    '' obteniendo el template de email
+                    Dim sTemplate As String
+                    ' Me.d is only ever set to True in this class, so once a carta porte licence
+                    ' is seen this instance keeps the carta porte layouts for every later call.
+                    If Me.d Then
+                        sTemplate = Const_Div_DataRow_BodyTemplate_CartaPorte()
+                    Else
+                        sTemplate = Const_Div_DataRow_BodyTemplate()
+                    End If
+
+                    ' This check runs after the layout choice, so the supplier-adjust template
+                    ' replaces both the carta porte and the standard template when it is enabled.
+                    If Me.IsEnabledAdjustSupplierResponse() Then sTemplate = Const_Div_DataRow_BodyTemplate_For_Adjust_SupplierEMAIL()
+
+                    '2017-08-08 se toma clave y nombre de proveedor
+                    Dim sNombre = CStr(itmRow.Item(Const_Campo_SATEmisorClave).ToString().Trim() + IIf((Not String.IsNullOrEmpty(itmRow.Item(Const_Campo_SATEmisorClave).ToString().Trim())) AndAlso (Not String.IsNullOrEmpty(itmRow.Item(Const_Campo_SATEmisorNombre).ToString().Trim())), " - ", String.Empty) + itmRow.Item(Const_Campo_SATEmisorNombre).ToString().Trim())
+                    sTemplate = sTemplate.Replace("[&STR_STATUSMSG]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Status).ToString().Trim()))
+                    sTemplate = sTemplate.Replace("[&STR_MSG]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Mensaje).ToString().Trim()))
+                    ' Emisor shows "clave - nombre" and the separator appears only when both are
+                    ' present, e.g. "P01" and "ACME" give "P01 - ACME", while an empty clave gives
+                    ' just "ACME".
+                    sTemplate = sTemplate.Replace("[&STR_EMISOR]", WebUtility.HtmlEncode(sNombre))
+                    ' A DBNull total or one that converts to False, such as zero, is written as a
+                    ' plain 0 without the decimal format; any other value is parsed as Double and
+                    ' formatted.
+                    sTemplate = sTemplate.Replace("[&STR_TOTAL]", CStr(IIf(Not IsDBNull(itmRow.Item(Const_Campo_SATComprobanteTotal)) AndAlso CBool(itmRow.Item(Const_Campo_SATComprobanteTotal)), Double.Parse(itmRow.Item(Const_Campo_SATComprobanteTotal).ToString()).ToString(Const_Decimal_Format_Default), 0)))
+                    sTemplate = sTemplate.Replace("[&STR_EMISORRFC]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Rfc).ToString().Trim()))
+                    sTemplate = sTemplate.Replace("[&STR_UUID]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_FolioDetalles).ToString().Trim()))
+
+                    ' The first capture group of the path regex is used; when the pattern does not
+                    ' match, Groups(1).Value is an empty string, so the serie slot is left blank
+                    ' instead of failing.
+                    Dim sNoCertSAT = Regex.Match(itmRow.Item(Const_Campo_TFD_RuledPathFile).ToString().Trim(), Const_Regex_FileUUIDFromPath).Groups(1).Value
+
+
+                    sTemplate = sTemplate.Replace("[&STR_FOLIO]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Folio).ToString().Trim()))
+                    ' The serie placeholder takes the value taken from the stamp file path, not a
+                    ' serie column of the row.
+                    sTemplate = sTemplate.Replace("[&STR_SERIE]", WebUtility.HtmlEncode(sNoCertSAT))
+
+                    'obtenemos método y forma de pago de la factura
+                    If Not IsNothing(operacionInfo) Then
+                        sTemplate = sTemplate.Replace("[&STR_METODOPAGO]", WebUtility.HtmlEncode(operacionInfo.MetodoPago.ToString().Trim()))
+                        sTemplate = sTemplate.Replace("[&STR_FORMAPAGO]", WebUtility.HtmlEncode(operacionInfo.FormaPago.ToString().Trim()))
+                    Else
+                        sTemplate = sTemplate.Replace("[&STR_METODOPAGO]", String.Empty)
+                        sTemplate = sTemplate.Replace("[&STR_FORMAPAGO]", String.Empty)
+                    End If
+
+                    sTemplate = sTemplate.Replace("[&STR_UUID]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Rfc).ToString().Trim()))
+                    sTemplate = sTemplate.Replace("[&STR_METODOPAGO]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Rfc).ToString().Trim()))
+                    sTemplate = sTemplate.Replace("[&STR_FORMAPAGO]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Rfc).ToString().Trim()))
+
+                    'dirección del emisor
+                    sTemplate = sTemplate.Replace("[&STR_DOMICILIO_FISCAL]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Domicilio_Fiscal).ToString().Trim()))
+
+                    ' Each flag column picks the latest-version colour only when it is not DBNull
+                    ' and converts to True; DBNull or False falls back to dark blue.
+                    sTemplate = sTemplate.Replace("[&STR_COLOR1]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_isNew)) AndAlso CBool(itmRow.Item(Const_Campo_isNew))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLOR2]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_isEdit)) AndAlso CBool(itmRow.Item(Const_Campo_isEdit))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLOR3]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_RFCProveedor)) AndAlso CBool(itmRow.Item(Const_Campo_RFCProveedor))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLOR4]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_Folio_ID)) AndAlso CBool(itmRow.Item(Const_Campo_Folio_ID))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLOR5]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_SATReceptorClave)) AndAlso CBool(itmRow.Item(Const_Campo_SATReceptorClave))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLOR_RFCR]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_RFCReceptor)) AndAlso CBool(itmRow.Item(Const_Campo_RFCReceptor))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLOR6]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_CFD_ReceptorAliasName)) AndAlso CBool(itmRow.Item(Const_Campo_CFD_ReceptorAliasName))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+
+                    ' The carta porte layout gets no street colour marker; the standard layout
+                    ' colours it from the receptor street flag.
+                    If Not Me.d Then
+                        sTemplate = sTemplate.Replace("[&STR_COLOR_RE_CALLE]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_Receptor_Domicilio_Calle)) AndAlso CBool(itmRow.Item(Const_Campo_Receptor_Domicilio_Calle))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                    End If
+
+                    ' These letter colours read the same seven flags as the background colours
+                    ' above, so a flag change has to be made in both blocks to keep a cell's text
+                    ' and background matched.
+                    sTemplate = sTemplate.Replace("[&STR_COLORCLAVEP]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_isNew)) AndAlso CBool(itmRow.Item(Const_Campo_isNew))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLORCLAVEU]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_isEdit)) AndAlso CBool(itmRow.Item(Const_Campo_isEdit))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLORNOIDENTIF]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_RFCProveedor)) AndAlso CBool(itmRow.Item(Const_Campo_RFCProveedor))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLORCANTIDAD]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_Folio_ID)) AndAlso CBool(itmRow.Item(Const_Campo_Folio_ID))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLORUNIDAD]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_SATReceptorClave)) AndAlso CBool(itmRow.Item(Const_Campo_SATReceptorClave))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLORDESCRIPCION]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_RFCReceptor)) AndAlso CBool(itmRow.Item(Const_Campo_RFCReceptor))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+                    sTemplate = sTemplate.Replace("[&STR_COLORVALORU]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_CFD_ReceptorAliasName)) AndAlso CBool(itmRow.Item(Const_Campo_CFD_ReceptorAliasName))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+
+                    ' This mirrors the street check above so the discount letter colour is only
+                    ' set outside the carta porte layout.
+                    If (Not Me.d) Then
+                        sTemplate = sTemplate.Replace("[&STR_COLORDESCUENTOS]", CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_Receptor_Domicilio_Calle)) AndAlso CBool(itmRow.Item(Const_Campo_Receptor_Domicilio_Calle))), Const_Color_HEX_Letter_LatestVersion, Const_Color_HEX_Letter_DarkBlue)))
+                    End If
+
+                    ' Rows are concatenated in input order, each opened with a white table row tag
+                    ' ahead of its filled template.
+                    sBody = sBody + "<tr bgcolor=""FFFFFF"">" + sTemplate
+
+                Next
+
+                ' An empty Rows array yields an empty string here rather than Nothing.
+                HTMLBody = sBody
+
+            Catch ex As Exception
+                ' Any failure in any row aborts the whole body; callers receive a plain Exception
+                ' carrying only the formatted message, which is also written to the console.
+                Dim sError As String = String.Format(Const_StandardError, ex.Message)
+                Console.WriteLine(sError)
+                Throw New Exception(sError)
+            End Try
+
+            Return HTMLBody
+        End Function
+
+
+        Public Function CreateHTMLResultBodyAdmin(ByVal Rows As DataRow()) As String
+            ' Same one-way switch as in CreateHTMLResultBody: it is never reset to False here.
+            If CONFIG.LicenseSerial = Const_CartaPorteVersion Then
+                Me.d = True
+            End If
+
+            Dim HTMLBody As String = Nothing
+            Try
+
+                'Carga el templeato
+
+                Dim HTMLTemplate As New StringBuilder(Const_HTML_Envelope)
+
+                'Actualiza la informaciòn
+
+                HTMLTemplate.AppendLine()
+                ' Header cells sit between one start and end pair so they form their own table
+                ' block before the details.
+                HTMLTemplate.AppendLine(Const_HTML_Body_Start)
+
+                'header de titulos de columnas
+                HTMLTemplate.AppendLine(CStr(Const_td_bold & IIf(Me.d, Const_td_gray, String.Empty) & Const_radNuMatrac & IIf(Me.d, String.Empty, Const_tipoSerie) & Const_td_Fol_Serie))
+
+                HTMLTemplate.AppendLine(Const_HTML_Body_End)
+
+                'Estructura el detalle del documento
+                For Each itmRow As DataRow In Rows
+
+                    Dim _Status As String = itmRow.Item(Const_Campo_Status).ToString().Trim()
+
+                    ' The file name is taken from the stamp path before the status check, and is
+                    ' empty when the regex does not match.
+                    Dim filename As String = Regex.Match(itmRow.Item(Const_Campo_TFD_RuledPathFile).ToString().Trim(), Const_Regex_FileUUIDFromPath).Groups(1).Value
+
+                    ' A row with a blank status is rendered as a single comment line instead of
+                    ' the full detail cells.
+                    If Not String.IsNullOrEmpty(_Status) Then
+
+                        'se actualiza el detalle
+                        HTMLTemplate.AppendLine(Const_HTML_Body_Start)
+
+
+                        'obteniendo datos del contribuyente
+
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_Emisor_Nom_Comercial))) AndAlso (Not String.IsNullOrEmpty(CStr(itmRow.Item(Const_Campo_Emisor_Nom_Comercial)))), itmRow.Item(Const_Campo_Emisor_Nom_Comercial).ToString().Trim(), String.Empty)))))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(CStr(IIf((Not IsDBNull(itmRow.Item(Const_Campo_Emisor_Razon_Social))) AndAlso (Not String.IsNullOrEmpty(CStr(itmRow.Item(Const_Campo_Emisor_Razon_Social)))), itmRow.Item(Const_Campo_Emisor_Razon_Social).ToString().Trim(), String.Empty)))))
+
+                        'obteniendo datos de la factura
+                        Dim sNombre = CStr(itmRow.Item(Const_Campo_SATEmisorClave).ToString().Trim() + IIf((Not String.IsNullOrEmpty(itmRow.Item(Const_Campo_SATEmisorClave).ToString().Trim())) AndAlso (Not String.IsNullOrEmpty(itmRow.Item(Const_Campo_SATEmisorNombre).ToString().Trim())), " - ", String.Empty) + itmRow.Item(Const_Campo_SATEmisorNombre).ToString().Trim())
+                        ' Same "clave - nombre" rule as the supplier body.
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(sNombre)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Rfc).ToString().Trim())))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Receptor_SAT_Nombre).ToString().Trim())))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Status).ToString().Trim())))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Mensaje).ToString().Trim())))
+
+                        ' The folio cell is added only in the carta porte layout, matching its
+                        ' header.
+                        If Me.d Then
+                            HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Folio).ToString().Trim())))
+                        End If
+
+                        ' The total is not HTML-encoded because it is always a formatted number or
+                        ' 0; zero or DBNull prints 0 without the decimal format.
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf(Not IsDBNull(itmRow.Item(Const_Campo_SATComprobanteTotal)) AndAlso CBool(itmRow.Item(Const_Campo_SATComprobanteTotal)), Double.Parse(itmRow.Item(Const_Campo_SATComprobanteTotal).ToString()).ToString(Const_Decimal_Format_Default), 0)))
+
+                        '28/07/2015 se actualiza template para mostrar el serie documento
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(filename.ToString().Trim())))
+
+                        ' The colour hex itself is written as cell content, one cell per flag, in
+                        ' the same order as the supplier template colours.
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_isNew)) AndAlso CBool(itmRow.Item(Const_Campo_isNew))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_isEdit)) AndAlso CBool(itmRow.Item(Const_Campo_isEdit))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_RFCProveedor)) AndAlso CBool(itmRow.Item(Const_Campo_RFCProveedor))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_Folio_ID)) AndAlso CBool(itmRow.Item(Const_Campo_Folio_ID))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_SATReceptorClave)) AndAlso CBool(itmRow.Item(Const_Campo_SATReceptorClave))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_RFCReceptor)) AndAlso CBool(itmRow.Item(Const_Campo_RFCReceptor))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_CFD_ReceptorAliasName)) AndAlso CBool(itmRow.Item(Const_Campo_CFD_ReceptorAliasName))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+
+                        ' Skipping the street cell in carta porte keeps the detail cell count in
+                        ' step with that header.
+                        If Not Me.d Then
+                            HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf((Not IsDBNull(itmRow.Item(Const_Campo_Receptor_Domicilio_Calle)) AndAlso CBool(itmRow.Item(Const_Campo_Receptor_Domicilio_Calle))), Const_Color_HEX_LatestVersion, Const_Color_HEX_DarkBlue)))
+                        End If
+
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Domicilio_Fiscal).ToString().Trim())))
+
+                    Else
+
+                        ' Comments are encoded but not trimmed, unlike the other cells.
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_BLANKLINE_WIDTHCOMMENTS, WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Comentarios).ToString())))
+
+                    End If
+
+                    '' termina la tabla agregado
+                    HTMLTemplate.AppendLine(Const_HTML_Body_End)
+
+                Next
+
+                'estructuración final del documento
+                HTMLTemplate.AppendLine(Const_HTML_Body_Final)
+
+                'Retorna el dcumento
+                HTMLBody = HTMLTemplate.ToString
+
+            Catch ex As Exception
+                Dim sError As String = String.Format(Const_StandardError, ex.Message)
+                Console.WriteLine(sError)
+                Throw New Exception(sError)
+            End Try
+
+            Return HTMLBody
+
+        End Function
+
+#End Region
+
+    End Class
+End Namespace

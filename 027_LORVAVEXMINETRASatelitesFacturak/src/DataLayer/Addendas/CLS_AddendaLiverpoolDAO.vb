@@ -1,0 +1,13 @@
+Imports System.Data.SqlClient
+Imports LORVAVEX.LorvavexCOMDetail
+
+Namespace DataLayer.Addendas
+    Public Class CLS_AddendaLiverpoolDAO
+
+        ''' <summary>
+        ''' Workbook name in the eFact_Addenda scheme used by sibling classes.
+        ''' </summary>
+        Public Const BookName As String = "eFact_AddendaLiverpool"
+
+    End Class
+End Namespace

@@ -1,0 +1,52 @@
+Imports System.Text
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Model
+Imports LORVAVEX.EVRERA.DataAccess
+Imports LORVAVEX.EVRERA
+
+Namespace DataLayer
+Public Class CLS_SATRiesgoPuestoDAL
+
+    Property ConnectionString As String
+    Private TABLA_SAT As String = p("c2F0X2Nfcmllc2dvX3B1ZXN0bw==")
+
+    Sub New()
+        If [GLOBAL].CONFIG IsNot Nothing Then
+            If Not String.IsNullOrEmpty([GLOBAL].CONFIG.SystemConnectionString) Then
+                Me.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString
+            End If
+        End If
+    End Sub
+
+    Public Function VerifyData(ByVal TablaRiesgoPuesto As DataTable) As Boolean
+        Dim sb As New StringBuilder
+        If TablaRiesgoPuesto IsNot Nothing Then
+            If TablaRiesgoPuesto.Rows.Count > 0 Then
+                For Each row As DataRow In TablaRiesgoPuesto.Rows
+                    sb.AppendLine(String.Format(SQL_I, row.Item(0), TABLA_SAT))
+                    sb.AppendLine(String.Format(SQL_B, TABLA_SAT))
+                    sb.AppendLine(String.Format(SQL_BIT, [GLOBAL].gUsuario.Iniciales, row.Item(0), row.Item(1)))
+                Next
+                sb.AppendLine(String.Format(SQL_U, TABLA_SAT))
+                sb.AppendLine(SQL_UIT)
+                sb.AppendLine(String.Format(SQL_CRH, TABLA_SAT))
+                sb.AppendLine(String.Format(SQL_IRH, TABLA_SAT))
+            End If
+        End If
+        SqlHelper.ExecuteNonQuery(sb.ToString, Me.ConnectionString)
+        Return True
+    End Function
+
+#Region " Catalogo "
+
+    ''' <summary>
+    ''' Obtiene el catalo de riesgos de puesto de la tabla de SAT
+    ''' </summary>
+    Public Function GetCatalogo() As DataTable
+        Dim Query As String = String.Format(SQL_S, Me.TABLA_SAT, ConstantesSql.WHERE & ConstantesSql.ESTADO_ACTIVO)
+        Return SqlHelper.ExecuteDatatable(Query, Me.ConnectionString)
+    End Function
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,65 @@
+Imports System.Text
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Model
+Imports LORVAVEX.EVRERA.DataAccess
+Imports LORVAVEX.EVRERA
+
+Namespace DataLayer
+Public Class CLS_SATTipoNominaDAL
+
+    Private TABLA_SAT As String = p("c2F0X2NfdGlwb19ub21pbmE=")
+
+    Private _ConnectionString As String
+    Public Property ConnectionString As String
+        Get
+            Return Me._ConnectionString
+        End Get
+        Set(value As String)
+            Me._ConnectionString = value
+        End Set
+    End Property
+
+#Region " Constructores "
+    Sub New()
+        If [GLOBAL].CONFIG IsNot Nothing Then
+            If Not String.IsNullOrEmpty([GLOBAL].CONFIG.SystemConnectionString) Then
+                Me.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString
+            End If
+        End If
+    End Sub
+#End Region
+
+#Region " Configuración SAT "
+    Public Function VerifyData(ByVal TablaTipoNomina As DataTable) As Boolean
+        Dim sb As New StringBuilder
+        If TablaTipoNomina IsNot Nothing Then
+            If TablaTipoNomina.Rows.Count > 0 Then
+                For Each row As DataRow In TablaTipoNomina.Rows
+                    sb.AppendLine(String.Format(SQL_I, row.Item(0), Me.TABLA_SAT))
+                    sb.AppendLine(String.Format(SQL_B, Me.TABLA_SAT))
+                    sb.AppendLine(String.Format(SQL_BIT, [GLOBAL].gUsuario.Iniciales, row.Item(0), row.Item(1)))
+                Next
+                sb.AppendLine(String.Format(SQL_U, Me.TABLA_SAT))
+                sb.AppendLine(SQL_UIT)
+                sb.AppendLine(String.Format(SQL_CRH, Me.TABLA_SAT))
+                sb.AppendLine(String.Format(SQL_IRH, Me.TABLA_SAT))
+            End If
+        End If
+        SqlHelper.ExecuteNonQuery(sb.ToString, Me.ConnectionString)
+        Return True
+    End Function
+#End Region
+
+#Region " Consultas "
+
+    ''' <summary>
+    ''' Obtiene el catalo de tipos de nómina de la tabla de SAT
+    ''' </summary>
+    Public Function GetCatalogo() As DataTable
+        Dim Query As String = String.Format(SQL_S, Me.TABLA_SAT, ConstantesSql.WHERE & ConstantesSql.ESTADO_ACTIVO)
+        Return SqlHelper.ExecuteDatatable(Query, Me.ConnectionString)
+    End Function
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,17 @@
+Namespace Entities.Guardata
+    Public Class CLS_UserSucursalInfo
+        Public Class FieldName
+            Public Const Id As String = "num_doc"
+            Public Const Usuario As String = "AsignadoAUsuario"
+            Public Const Sucursal As String = "Sucursal"
+        End Class
+
+        Public Property Id As Integer
+        ''' <summary>
+        ''' Strings start empty, not Nothing. The key column here is lowercase num_doc, unlike the
+        ''' NUM_DOC used elsewhere.
+        ''' </summary>
+        Public Property Usuario As String = String.Empty
+        Public Property Sucursal As String = String.Empty
+    End Class
+End Namespace

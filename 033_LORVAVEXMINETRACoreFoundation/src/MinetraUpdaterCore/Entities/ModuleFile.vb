@@ -1,0 +1,14 @@
+Imports System.Xml.Serialization
+
+Namespace MinetraUpdaterCore.Entities
+''' <summary>
+''' A file name and version pair, both written as XML attributes.
+''' </summary>
+Public Class ModuleFile
+    <XmlAttribute>
+    Public Property Name As String
+
+    <XmlAttribute>
+    Public Property Version As String
+End Class
+End Namespace

@@ -1,0 +1,135 @@
+using System.Collections.Generic;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
+
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
+{
+    /// <summary>
+    /// Thread-safe list of requests waiting to be downloaded. The list is static, so every instance
+    /// shares one list and one lock.
+    /// </summary>
+    internal class CLS_DescargasPendientes_BAL
+    {
+        public static List<CLS_SolicitudInfo> _SolicitudesSat = new List<CLS_SolicitudInfo>();
+
+        public void Add(CLS_SolicitudInfo solicitudSat)
+        {
+            // Locks on the shared static list, so adds from any instance are serialized.
+            lock (_SolicitudesSat)
+            {
+                _SolicitudesSat.Add(solicitudSat);
+            }
+        }
+
+        public void Remove(CLS_SolicitudInfo solicitudSat)
+        {
+            lock (_SolicitudesSat)
+            {
+                // Uses the default equality of CLS_SolicitudInfo. Only the first equal entry is
+                // removed, and a missing entry is ignored.
+                if (_SolicitudesSat != null && _SolicitudesSat.Count > 0 && _SolicitudesSat.Contains(solicitudSat))
+                {
+                    _SolicitudesSat.Remove(solicitudSat);
+                }
+            }
+        }
+
+        public void Remove(string idSolicitudSat)
+        {
+            lock (_SolicitudesSat)
+            {
+                if (_SolicitudesSat != null && _SolicitudesSat.Count > 0)
+                {
+                    // Entries with a blank IdSolicitud never match, so a blank key removes
+                    // nothing.
+                    CLS_SolicitudInfo solicitudSat = _SolicitudesSat.Find(x => !string.IsNullOrWhiteSpace(x.IdSolicitud) && x.IdSolicitud == idSolicitudSat);
+                    if (solicitudSat != null)
+                    {
+                        _SolicitudesSat.Remove(solicitudSat);
+                    }
+                }
+            }
+        }
+
+        public void Remove(int Id, int ProjectId)
+        {
+            lock (_SolicitudesSat)
+            {
+                if (_SolicitudesSat != null && _SolicitudesSat.Count > 0)
+                {
+                    // Requires a positive Id and a positive ProjectId. Entries still tagged with
+                    // project 0 cannot be removed this way.
+                    CLS_SolicitudInfo solicitudSat = _SolicitudesSat.Find(x => x.Id > 0 && x.Id == Id && x.ProjectId > 0 && x.ProjectId == ProjectId);
+                    if (solicitudSat != null)
+                    {
+                        _SolicitudesSat.Remove(solicitudSat);
+                    }
+                }
+            }
+        }
+
+        public CLS_SolicitudInfo Find(string idSolicitudSat)
+        {
+            lock (_SolicitudesSat)
+            {
+                if (_SolicitudesSat != null && _SolicitudesSat.Count > 0)
+                {
+                    // Has no blank-key filter, unlike Remove(string). Returns the first match, or
+                    // null when the list is empty.
+                    return _SolicitudesSat.Find(x => x.IdSolicitud == idSolicitudSat);
+                }
+                else
+                {
+                    return null;
+                }
+            }
+        }
+
+        public CLS_SolicitudInfo FindById(int Id)
+        {
+            lock (_SolicitudesSat)
+            {
+                if (_SolicitudesSat != null && _SolicitudesSat.Count > 0)
+                {
+                    // Returns the first entry with this Id across all projects. Use
+                    // FindByIdAndIdProject when ids can repeat between projects.
+                    return _SolicitudesSat.Find(x => x.Id == Id);
+                }
+                else
+                {
+                    return null;
+                }
+            }
+        }
+
+        public CLS_SolicitudInfo FindByIdAndIdProject(int Id, int IdProject)
+        {
+            lock (_SolicitudesSat)
+            {
+                if (_SolicitudesSat != null && _SolicitudesSat.Count > 0)
+                {
+                    // Exact match with no positive-value guard, so zero values can match.
+                    return _SolicitudesSat.Find(x => x.Id == Id && x.ProjectId == IdProject);
+                }
+                else
+                {
+                    return null;
+                }
+            }
+        }
+
+        public int Count()
+        {
+            lock (_SolicitudesSat)
+            {
+                return _SolicitudesSat.Count;
+            }
+        }
+
+        public List<CLS_SolicitudInfo> GetAll()
+        {
+            // Returns the shared list without taking the lock. Callers reading it race with Add
+            // and Remove from other threads.
+            return _SolicitudesSat;
+        }
+    }
+}

@@ -1,0 +1,10 @@
+using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos;
+
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.ComercioExterior
+{
+    /// <summary>
+    /// Adds no members; marks the receiver's address as read from the tax authority.
+    /// </summary>
+    public class CLS_DomicilioReceptorSATInfo : CLS_DomicilioReceptor
+    { }
+}

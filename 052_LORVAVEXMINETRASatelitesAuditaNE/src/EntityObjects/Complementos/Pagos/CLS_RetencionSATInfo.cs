@@ -1,0 +1,10 @@
+using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
+
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Pagos
+{
+    /// <summary>
+    /// Adds no members; the type only marks a withholding as read from the tax authority.
+    /// </summary>
+    public class CLS_RetencionSATInfo : CLS_Retencion
+    { }
+}

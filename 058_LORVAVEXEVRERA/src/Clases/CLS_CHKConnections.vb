@@ -1,0 +1,82 @@
+Imports LORVAVEX.EVRERA.DataAccess
+Imports System.Data.SqlClient
+
+Namespace Clases
+''' <summary>
+''' Holds one connection and one transaction per database so the three can be finished together
+''' through CloseWithCommit or CloseWithRollBack.
+''' </summary>
+Public Class CLS_CHKConnections
+
+#Region "Propiedades"
+
+    Public Property ConnectionEbook As SqlConnection
+    Public Property TransactionEbook As SqlTransaction
+    Public Property ConnectionEstuder As SqlConnection
+    Public Property TransactionEstuder As SqlTransaction
+    Public Property ConnectionPassword As SqlConnection
+    Public Property TransactionPassword As SqlTransaction
+#End Region
+
+    Public Sub StartConnectionsAndTransactions()
+        Try
+            ConnectionEbook = New SqlConnection([GLOBAL].CONFIG.SystemConnectionString)
+            ConnectionEbook.Open()
+            ConnectionEstuder = New SqlConnection([GLOBAL].CONFIG.EstuderConnectionString)
+            ConnectionEstuder.Open()
+            ConnectionPassword = New SqlConnection([GLOBAL].CONFIG.PassConnectionString)
+            ConnectionPassword.Open()
+            ' All three connections are opened before any transaction begins. Each transaction
+            ' belongs to its own connection and must be passed with commands against that
+            ' database.
+            TransactionEbook = ConnectionEbook.BeginTransaction(IsolationLevel.ReadCommitted)
+            TransactionEstuder = ConnectionEstuder.BeginTransaction(IsolationLevel.ReadCommitted)
+            TransactionPassword = ConnectionPassword.BeginTransaction(IsolationLevel.ReadCommitted)
+        Catch ex As Exception
+            Throw New Exception(String.Format("ERROR.StartConnectionAndTransaction : {0}", ex.Message))
+        End Try
+    End Sub
+
+    Public Sub CloseWithCommit()
+        Try
+            ' The commits are separate, not one distributed transaction. If a later commit throws,
+            ' the earlier ones are already permanent and the remaining commits and closes are
+            ' skipped.
+            TransactionEbook.Commit()
+            TransactionEstuder.Commit()
+            TransactionPassword.Commit()
+            ConnectionEbook.Close()
+            ConnectionEbook.Dispose()
+            ConnectionEstuder.Close()
+            ConnectionEstuder.Dispose()
+            ConnectionPassword.Close()
+            ConnectionPassword.Dispose()
+            ' This is reached only when every commit and close succeeded. Any earlier exception
+            ' leaves SqlHelper.CHKConnections set.
+            SqlHelper.CHKConnections = Nothing
+        Catch ex As Exception
+            Throw New Exception(String.Format("ERROR.CloseWithCommit : {0}", ex.Message))
+        End Try
+    End Sub
+
+    Public Sub CloseWithRollBack()
+        Try
+            ' The same order as the commits applies. A failing rollback skips the remaining
+            ' rollbacks, the closes and the reset of SqlHelper.CHKConnections.
+            TransactionEbook.Rollback()
+            TransactionEstuder.Rollback()
+            TransactionPassword.Rollback()
+            ConnectionEbook.Close()
+            ConnectionEbook.Dispose()
+            ConnectionEstuder.Close()
+            ConnectionEstuder.Dispose()
+            ConnectionPassword.Close()
+            ConnectionPassword.Dispose()
+            SqlHelper.CHKConnections = Nothing
+        Catch ex As Exception
+            Throw New Exception(String.Format("ERROR.CloseWithRollBack : {0}", ex.Message))
+        End Try
+    End Sub
+
+End Class
+End Namespace

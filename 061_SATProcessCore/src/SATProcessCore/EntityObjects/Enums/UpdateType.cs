@@ -1,0 +1,13 @@
+namespace SATProcessCore.EntityObjects.Enums
+{
+    /// <summary>
+    /// Class of an update.
+    /// </summary>
+    public enum UpdateType
+    {
+        Standard,
+        Feature,
+        Fix,
+        Critical
+    }
+}

@@ -1,0 +1,24 @@
+namespace SATProcessCore.EntityObjects.Enums
+{
+    /// <summary>
+    /// Same type name as the DownloadCenter enum in another namespace, with explicit numbers
+    /// starting at 1.
+    /// </summary>
+    public enum eDocumentType
+    {
+        CD_METADATOS = 1,
+        CD_CFDI = 2,
+        CD_VISORES = 3,
+        CD_SITUACION_FISCAL = 4,
+        CD_OPINION_DE_CUMPLIMIENTO = 5,
+        CD_REPS = 6,
+        CD_RETENCIONES = 7,
+        CD_DECLARACION_ANUAL = 8,
+        CD_DECLARACION_PROVISIONAL = 9,
+        CD_DECLARACION_MENSUAL = 10,
+        CD_DECLARACION_RIF = 11,
+        CD_DEVOLUCIONES = 12,
+        CD_CONTABILIDAD_ELECTRONICA = 13,
+        CD_ACUSE_DE_CANCELACION = 14
+    }
+}

@@ -1,0 +1,49 @@
+Partial Public NotInheritable Class CfdListForm
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+
+    Friend WithEvents NewButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents EditButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents DeleteButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents PrintButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents MainPage As DevExpress.XtraBars.Ribbon.RibbonPage
+    Friend WithEvents MainGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents ExportButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ImportButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ImagesSmall As DevExpress.Utils.ImageCollection
+    Friend WithEvents InvoiceView As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents FilterPanel As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents ImagesLarge As DevExpress.Utils.ImageCollection
+    Friend WithEvents StatusLabel As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents CountLabel As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents SearchButton As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents CancelButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents UuidColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents SeriesColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents FolioColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents DateColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents TotalColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents StateColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents ClientColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents TaxColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents SubtotalColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents CurrencyColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents NoteColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents CancelDateColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents PaymentColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents ReportButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ReferenceColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Public WithEvents InvoiceGrid As DevExpress.XtraGrid.GridControl
+    Friend WithEvents PreviewButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ViewGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents RefreshButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ActionsGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents SourceColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents TargetColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents ValidateButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents StampButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents StampGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents StampColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents StampDateColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents ToolsGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+
+End Class

@@ -1,0 +1,49 @@
+Partial NotInheritable Class CfdiRibbonForm
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+
+    Friend WithEvents _firstBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _secondBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _thirdBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _fourthBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _ribbonPage As DevExpress.XtraBars.Ribbon.RibbonPage
+    Friend WithEvents _ribbonPageGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents _fifthBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _sixthBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _imageCollection As DevExpress.Utils.ImageCollection
+    Friend WithEvents _gridView As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents _panelControl As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents _secondImageCollection As DevExpress.Utils.ImageCollection
+    Friend WithEvents _comboBoxEdit As DevExpress.XtraEditors.ComboBoxEdit
+    Friend WithEvents _labelControl As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents _spinEdit As DevExpress.XtraEditors.SpinEdit
+    Friend WithEvents _secondLabelControl As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents _simpleButton As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents _seventhBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _firstGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _secondGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _thirdGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _fourthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _fifthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _sixthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _seventhGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _eighthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _ninthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _tenthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _eleventhGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _twelfthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _thirteenthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _eighthBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _fourteenthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Public WithEvents _gridControl As DevExpress.XtraGrid.GridControl
+    Friend WithEvents _ninthBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _secondRibbonPageGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents _tenthBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _thirdRibbonPageGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents _fifteenthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _sixteenthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _eleventhBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _twelfthBarButton As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents _fourthRibbonPageGroup As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents _seventeenthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents _eighteenthGridColumn As DevExpress.XtraGrid.Columns.GridColumn
+End Class

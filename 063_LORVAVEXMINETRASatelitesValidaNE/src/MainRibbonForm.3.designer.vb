@@ -1,0 +1,50 @@
+Partial Public NotInheritable Class MainRibbonForm
+    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
+
+    Friend WithEvents barButtonItemReportYearly As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barSubItemFilter As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barButtonItemRefresh As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barSubItemSort As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemGroup As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemLayout As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemTheme As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemLanguage As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemRecent As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemWindow As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemMacros As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents barSubItemTools As DevExpress.XtraBars.BarSubItem
+    Friend WithEvents ToolbarButtonOne As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents ToolbarButtonTwo As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemSearch As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemFind As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemReplace As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemSelectAll As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents TextLookup As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemRename As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemDuplicate As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemMoveUp As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemMoveDown As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemPasteSpecial As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemPaste As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemFormat As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemBold As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemItalic As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemUnderline As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemAlign As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemZoomIn As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemZoomOut As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemFullScreen As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemGrid As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemRuler As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemStatusBarToggle As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemToolbarToggle As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemPreferences As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemHelpTopics As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemCheckUpdates As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemSupport As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemLicense As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemFeedback As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemLogout As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemSwitchUser As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barButtonItemBackup As DevExpress.XtraBars.BarButtonItem
+End Class
