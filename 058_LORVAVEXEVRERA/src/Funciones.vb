@@ -922,7 +922,7 @@ Public NotInheritable Class Funciones
     Public Shared Function login_(ByVal xUsr As CLS_USUARIO) As Boolean
 
         Dim usr As CLS_USUARIO = Nothing
-        Dim paso As New Forms.xLogin(xUsr)
+        Dim paso As New Forms.Login(xUsr)
         Try
             paso.ShowDialog()
             If paso.bSalir Then
@@ -1106,7 +1106,7 @@ Public NotInheritable Class Funciones
                     ChPass_(USUARIO)
                 End If
             ElseIf e.KeyCode = Keys.P And e.Alt Then
-                Dim mpreg As New Forms.Preguntas
+                Dim mpreg As New Forms.Preguntar
                 With mpreg
                     .userInitials = USUARIO.Iniciales
                     .userName = USUARIO.Nombre
@@ -1141,7 +1141,7 @@ Public NotInheritable Class Funciones
                     ChPass_(USUARIO)
                 End If
             ElseIf e.KeyCode = Keys.P And e.Alt Then
-                Dim mpreg As New Forms.Preguntas
+                Dim mpreg As New Forms.Preguntar
                 With mpreg
                     .userInitials = USUARIO.Iniciales
                     .userName = USUARIO.Nombre

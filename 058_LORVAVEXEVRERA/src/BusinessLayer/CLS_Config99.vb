@@ -305,6 +305,15 @@ Namespace BusinessLayer
             End Set
         End Property
 
+        ''' <summary>
+        ''' The Estuder database under its former name, as the license and task-list code reads it.
+        ''' </summary>
+        Public ReadOnly Property WelraviaConnectionString() As String
+            Get
+                Return _estuderConnectionString
+            End Get
+        End Property
+
         Dim _licenseServer As String
 
         Public Property LicenseServer() As String

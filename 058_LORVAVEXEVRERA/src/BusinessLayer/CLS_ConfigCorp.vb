@@ -124,6 +124,21 @@ Public Class CLS_ConfigCorp
     Public Property DbConsoftPassword As String
     Public Property DbConsoftDataBase As String
 
+    ''' <summary>
+    ''' The corporate (Minetra) database is the one kept under the Consoft keys.
+    ''' </summary>
+    Public ReadOnly Property DbMinetraServer As String
+        Get
+            Return DbConsoftServer
+        End Get
+    End Property
+
+    Public ReadOnly Property DbMinetraConnectionString As String
+        Get
+            Return DbConsoftConnectionString
+        End Get
+    End Property
+
     Public Property LicenseCode As String
     Public Property ProjectCode As String
     Public Property ProjectName As String

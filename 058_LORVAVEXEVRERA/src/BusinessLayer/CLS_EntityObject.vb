@@ -410,6 +410,43 @@ Namespace BusinessLayer
             FI.Flush()
             FI.Close()
         End Sub
+
+        ''' <summary>
+        ''' Writes an entry to the log LogName under the source Source.
+        ''' </summary>
+        Public Shared Function Log(Source As String, LogName As String, Message As String, EventType As EventLogEntryType, EventId As Integer) As Boolean
+            Return WriteToEventLog(Message, If(String.IsNullOrWhiteSpace(Source), "Minetra", Source), EventType, If(String.IsNullOrWhiteSpace(LogName), "Application", LogName))
+        End Function
+
+        ''' <summary>
+        ''' Writes the whole file, retrying while another process holds it, for at most
+        ''' TimeOut milliseconds; then the last error is thrown.
+        ''' </summary>
+        Public Shared Sub FileWriteAllText(FileName As String, Text As String, TimeOut As Integer)
+            RetryWhileLocked(Sub() IO.File.WriteAllText(FileName, Text), TimeOut)
+        End Sub
+
+        ''' <summary>
+        ''' Reads the whole file, retrying while another process holds it, for at most TimeOut
+        ''' milliseconds; then the last error is thrown.
+        ''' </summary>
+        Public Shared Function FileReadAllText(FileName As String, TimeOut As Integer) As String
+            Dim Text As String = Nothing
+            RetryWhileLocked(Sub() Text = IO.File.ReadAllText(FileName), TimeOut)
+            Return Text
+        End Function
+
+        Private Shared Sub RetryWhileLocked(Action As Action, TimeOut As Integer)
+            Dim Watch As Stopwatch = Stopwatch.StartNew()
+            Do
+                Try
+                    Action()
+                    Return
+                Catch ex As IO.IOException When Watch.ElapsedMilliseconds < TimeOut AndAlso Not TypeOf ex Is IO.FileNotFoundException AndAlso Not TypeOf ex Is IO.DirectoryNotFoundException
+                    Threading.Thread.Sleep(50)
+                End Try
+            Loop
+        End Sub
     End Class
 
 #End Region

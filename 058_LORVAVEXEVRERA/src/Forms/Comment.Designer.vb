@@ -34,6 +34,12 @@ Partial Class Comment
     Friend WithEvents txtTitle As System.Windows.Forms.TextBox
     Friend WithEvents btnSave As System.Windows.Forms.Button
     Friend WithEvents txtAdd As System.Windows.Forms.TextBox
+    Friend WithEvents lblDescPregunta As System.Windows.Forms.Label
+    Friend WithEvents lblTipo As System.Windows.Forms.Label
+    Friend WithEvents lblDetalle As System.Windows.Forms.Label
+    Friend WithEvents lblDescRespuesta As System.Windows.Forms.Label
+    Friend WithEvents lblTipoRespuesta As System.Windows.Forms.Label
+    Friend WithEvents lblRespuesta As System.Windows.Forms.Label
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
@@ -57,7 +63,37 @@ Partial Class Comment
         Me.btnSave = New System.Windows.Forms.Button()
         Me.txtAdd = New System.Windows.Forms.TextBox()
         Me.btnCancel = New System.Windows.Forms.Button()
+        Me.lblDescPregunta = New System.Windows.Forms.Label()
+        Me.lblTipo = New System.Windows.Forms.Label()
+        Me.lblDetalle = New System.Windows.Forms.Label()
+        Me.lblDescRespuesta = New System.Windows.Forms.Label()
+        Me.lblTipoRespuesta = New System.Windows.Forms.Label()
+        Me.lblRespuesta = New System.Windows.Forms.Label()
         Me.GroupBox3.SuspendLayout()
+        Me.GroupBox3.Controls.Add(Me.lblDescPregunta)
+        Me.lblDescPregunta.Location = New System.Drawing.Point(12, 24)
+        Me.lblDescPregunta.Name = "lblDescPregunta"
+        Me.lblDescPregunta.Size = New System.Drawing.Size(92, 20)
+        Me.GroupBox3.Controls.Add(Me.lblTipo)
+        Me.lblTipo.Location = New System.Drawing.Point(12, 47)
+        Me.lblTipo.Name = "lblTipo"
+        Me.lblTipo.Size = New System.Drawing.Size(92, 20)
+        Me.GroupBox3.Controls.Add(Me.lblDetalle)
+        Me.lblDetalle.Location = New System.Drawing.Point(12, 71)
+        Me.lblDetalle.Name = "lblDetalle"
+        Me.lblDetalle.Size = New System.Drawing.Size(92, 20)
+        Me.GroupBox5.Controls.Add(Me.lblDescRespuesta)
+        Me.lblDescRespuesta.Location = New System.Drawing.Point(12, 24)
+        Me.lblDescRespuesta.Name = "lblDescRespuesta"
+        Me.lblDescRespuesta.Size = New System.Drawing.Size(92, 20)
+        Me.GroupBox5.Controls.Add(Me.lblTipoRespuesta)
+        Me.lblTipoRespuesta.Location = New System.Drawing.Point(12, 47)
+        Me.lblTipoRespuesta.Name = "lblTipoRespuesta"
+        Me.lblTipoRespuesta.Size = New System.Drawing.Size(92, 20)
+        Me.GroupBox5.Controls.Add(Me.lblRespuesta)
+        Me.lblRespuesta.Location = New System.Drawing.Point(12, 71)
+        Me.lblRespuesta.Name = "lblRespuesta"
+        Me.lblRespuesta.Size = New System.Drawing.Size(92, 20)
         Me.Usuario2.SuspendLayout()
         Me.GroupBox5.SuspendLayout()
         Me.Usuario1.SuspendLayout()
