@@ -1,0 +1,17 @@
+// Stand-in for SpreadsheetGear.IRange, written from this project's callers.
+using System.Data;
+
+namespace SpreadsheetGear
+{
+    public interface IRange
+    {
+        /// <summary>The range given in A1 notation ("B2" or "A1:C3"), relative to this range.</summary>
+        IRange this[string address] { get; }
+        IRange Columns { get; }
+        object Value { get; set; }
+        /// <summary>Writes the column names in the first row and the rows below, from the range's top-left cell.</summary>
+        void CopyFromDataTable(DataTable dataTable, Data.SetDataFlags flags);
+        /// <summary>Marks the columns of the range to be sized to their content when saved.</summary>
+        void AutoFit();
+    }
+}
