@@ -1,0 +1,83 @@
+// Stand-in for DevExpress DevExpress.XtraEditors.BaseEdit, written from this project's callers.
+using System;
+using DevExpress.XtraEditors.Repository;
+
+namespace DevExpress.XtraEditors
+{
+    /// <summary>An editor: a value (EditValue) shown by a hosted WinForms control, with its settings in Properties.</summary>
+    public class BaseEdit : BaseControl
+    {
+        readonly RepositoryItem properties;
+        object editValue;
+        bool showing;
+
+        public BaseEdit()
+        {
+            properties = CreateProperties();
+            properties.OwnerEdit = this;
+        }
+
+        /// <summary>The settings object of this editor kind.</summary>
+        protected virtual RepositoryItem CreateProperties() { return new RepositoryItem(); }
+
+        public RepositoryItem Properties { get { return properties; } }
+
+        public event EventHandler EditValueChanged;
+
+        public virtual object EditValue
+        {
+            get { return editValue; }
+            set
+            {
+                if (Equals(editValue, value)) return;
+                editValue = value;
+                ShowValue();
+                OnEditValueChanged();
+            }
+        }
+
+        /// <summary>Takes a value the user entered in the hosted control.</summary>
+        protected void SetValueFromUser(object value)
+        {
+            if (showing || Equals(editValue, value)) return;
+            editValue = value;
+            IsModified = true;
+            OnEditValueChanged();
+        }
+
+        protected virtual void OnEditValueChanged()
+        {
+            base.OnTextChanged(EventArgs.Empty);
+            EditValueChanged?.Invoke(this, EventArgs.Empty);
+            properties.RaiseEditValueChanged(this);
+        }
+
+        /// <summary>Puts EditValue into the hosted control.</summary>
+        protected void ShowValue()
+        {
+            showing = true;
+            try { ShowValueCore(editValue); }
+            finally { showing = false; }
+        }
+
+        protected virtual void ShowValueCore(object value) { }
+
+        protected internal virtual void OnPropertiesChanged() { ShowValue(); }
+
+        /// <summary>The text the editor shows for its value.</summary>
+        protected virtual string DisplayText(object value)
+        {
+            return value == null || value is DBNull ? "" : Convert.ToString(value);
+        }
+
+        public override string Text
+        {
+            get { return DisplayText(editValue); }
+            set { EditValue = value; }
+        }
+
+        public bool IsModified { get; set; }
+
+        public bool ReadOnly { get { return properties.ReadOnly; } set { properties.ReadOnly = value; } }
+    }
+}

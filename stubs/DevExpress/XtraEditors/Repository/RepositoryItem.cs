@@ -1,0 +1,47 @@
+// Stand-in for DevExpress DevExpress.XtraEditors.Repository.RepositoryItem, written from this project's callers.
+using System;
+using System.ComponentModel;
+using DevExpress.Utils;
+
+namespace DevExpress.XtraEditors.Repository
+{
+    /// <summary>The settings of an editor (its Properties), or an editor kind a grid column edits with.</summary>
+    public class RepositoryItem : Component, ISupportInitialize
+    {
+        readonly AppearanceObject appearance = new AppearanceObject();
+        bool readOnly;
+        string nullText = "";
+
+        public RepositoryItem()
+        {
+            appearance.Changed += (s, e) => { if (OwnerEdit != null) appearance.ApplyTo(OwnerEdit); };
+        }
+
+        /// <summary>The editor whose Properties these are; null for a grid column's editor.</summary>
+        public BaseEdit OwnerEdit { get; internal set; }
+
+        /// <summary>Called when a setting the editor shows has changed.</summary>
+        protected void Refresh()
+        {
+            if (OwnerEdit != null) OwnerEdit.OnPropertiesChanged();
+        }
+
+        public AppearanceObject Appearance { get { return appearance; } }
+
+        public bool ReadOnly { get { return readOnly; } set { readOnly = value; Refresh(); } }
+
+        public string NullText { get { return nullText; } set { nullText = value; Refresh(); } }
+
+        public bool AutoHeight { get; set; } = true;
+
+        public string Name { get; set; }
+
+        public event EventHandler EditValueChanged;
+
+        internal void RaiseEditValueChanged(object sender) { EditValueChanged?.Invoke(sender, EventArgs.Empty); }
+
+        public void BeginInit() { }
+
+        public void EndInit() { Refresh(); }
+    }
+}

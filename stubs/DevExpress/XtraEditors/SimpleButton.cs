@@ -1,0 +1,44 @@
+// Stand-in for DevExpress DevExpress.XtraEditors.SimpleButton, written from this project's callers.
+using System;
+using System.Drawing;
+using System.Windows.Forms;
+using DevExpress.Utils;
+
+namespace DevExpress.XtraEditors
+{
+    /// <summary>A WinForms Button. Its image comes from an ImageCollection by ImageIndex, or from Image.</summary>
+    public class SimpleButton : Button
+    {
+        readonly AppearanceObject appearance = new AppearanceObject();
+        object imageList;
+        int imageIndex = -1;
+
+        public SimpleButton()
+        {
+            appearance.Changed += (s, e) => appearance.ApplyTo(this);
+            TextImageRelation = TextImageRelation.ImageBeforeText;
+        }
+
+        public AppearanceObject Appearance { get { return appearance; } }
+
+        public new object ImageList
+        {
+            get { return imageList; }
+            set { imageList = value; ShowImage(); }
+        }
+
+        public new int ImageIndex
+        {
+            get { return imageIndex; }
+            set { imageIndex = value; ShowImage(); }
+        }
+
+        void ShowImage()
+        {
+            Image img = ImageCollection.GetImage(imageList, imageIndex);
+            if (img != null) base.Image = img;
+        }
+
+        public IStyleController StyleController { get; set; }
+    }
+}

@@ -1,0 +1,73 @@
+// Stand-in for DevExpress DevExpress.XtraGrid.Columns.GridColumn, written from this project's callers.
+using System.ComponentModel;
+using DevExpress.Utils;
+using DevExpress.XtraEditors.Repository;
+using DevExpress.XtraGrid.Views.Base;
+
+namespace DevExpress.XtraGrid.Columns
+{
+    /// <summary>A column of a grid view: the data field it shows, its caption, its place and its editor.</summary>
+    public class GridColumn : Component
+    {
+        string fieldName = "", caption;
+        bool visible;
+        int visibleIndex = -1, width = 75;
+        RepositoryItem columnEdit;
+        readonly AppearanceObject appearanceCell = new AppearanceObject(), appearanceHeader = new AppearanceObject();
+        readonly FormatInfo displayFormat = new FormatInfo();
+        readonly OptionsColumn optionsColumn = new OptionsColumn();
+
+        public GridColumn()
+        {
+            optionsColumn.Changed = Changed;
+            appearanceCell.Changed += (s, e) => Changed();
+            appearanceHeader.Changed += (s, e) => Changed();
+        }
+
+        /// <summary>The view that holds the column.</summary>
+        public ColumnView View { get; internal set; }
+
+        internal void Changed() { if (View != null) View.ColumnsChanged(); }
+
+        public string Name { get; set; }
+        public string FieldName { get { return fieldName; } set { fieldName = value ?? ""; Changed(); } }
+        public string Caption { get { return string.IsNullOrEmpty(caption) ? fieldName : caption; } set { caption = value; Changed(); } }
+        public string CustomizationCaption { get; set; }
+        public object Tag { get; set; }
+
+        /// <summary>A visible column has a VisibleIndex of 0 or more.</summary>
+        public bool Visible
+        {
+            get { return visible; }
+            set
+            {
+                if (visible == value) return;
+                visible = value;
+                if (value && visibleIndex < 0 && View != null) visibleIndex = View.Columns.NextVisibleIndex();
+                if (!value) visibleIndex = -1;
+                Changed();
+            }
+        }
+
+        public int VisibleIndex
+        {
+            get { return visibleIndex; }
+            set { visibleIndex = value < 0 ? -1 : value; visible = value >= 0; Changed(); }
+        }
+
+        public int Width { get { return width; } set { width = value; Changed(); } }
+        public int MinWidth { get; set; }
+        public int MaxWidth { get; set; }
+        public RepositoryItem ColumnEdit { get { return columnEdit; } set { columnEdit = value; Changed(); } }
+        public AppearanceObject AppearanceCell { get { return appearanceCell; } }
+        public AppearanceObject AppearanceHeader { get { return appearanceHeader; } }
+        public FormatInfo DisplayFormat { get { return displayFormat; } }
+        public OptionsColumn OptionsColumn { get { return optionsColumn; } }
+        public int AbsoluteIndex { get { return View == null ? -1 : View.Columns.IndexOf(this); } }
+
+        /// <summary>Sizes the column to its caption and the text of its cells.</summary>
+        public void BestFit() { var g = View as Views.Grid.GridView; if (g != null) g.BestFitColumn(this); }
+
+        public override string ToString() { return Caption; }
+    }
+}

@@ -1,0 +1,13 @@
+// Stand-in for DevExpress DevExpress.XtraGrid.Views.Grid.GridOptionsSelection, written from this project's callers.
+namespace DevExpress.XtraGrid.Views.Grid
+{
+    public class GridOptionsSelection
+    {
+        internal System.Action Changed;
+        bool multiSelect;
+
+        public bool MultiSelect { get { return multiSelect; } set { multiSelect = value; Changed?.Invoke(); } }
+        public bool EnableAppearanceFocusedCell { get; set; } = true;
+        public bool EnableAppearanceFocusedRow { get; set; } = true;
+    }
+}

@@ -1,0 +1,58 @@
+// Stand-in for DevExpress DevExpress.XtraLayout.LayoutControl, written from this project's callers.
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+using DevExpress.XtraEditors;
+
+namespace DevExpress.XtraLayout
+{
+    /// <summary>A container that places its child controls by the items of its Root group.</summary>
+    public class LayoutControl : ContainerControl, ISupportInitialize, IStyleController
+    {
+        LayoutControlGroup root;
+        int initializing;
+
+        public LayoutControl()
+        {
+            Root = new LayoutControlGroup { GroupBordersVisible = false, Name = "Root" };
+        }
+
+        public LayoutControlGroup Root
+        {
+            get { return root; }
+            set
+            {
+                if (root != null) root.RootOwner = null;
+                root = value;
+                if (root != null) root.RootOwner = this;
+                PerformLayout();
+            }
+        }
+
+        public OptionsView OptionsView { get; } = new OptionsView();
+
+        public LayoutControlItem AddItem(string text, Control control) { return root.AddItem(text, control); }
+
+        /// <summary>Controls that keep their own height in a taller cell (one-line editors, buttons, labels).</summary>
+        internal static bool KeepsHeight(Control c)
+        {
+            return c is TextEdit && !(c is MemoEdit) || c is SimpleButton || c is LabelControl || c is CheckEdit || c is BaseProgressBarControl;
+        }
+
+        protected override void OnLayout(LayoutEventArgs e)
+        {
+            base.OnLayout(e);
+            if (initializing > 0 || root == null) return;
+            root.ArrangeItems(this, new Rectangle(root.Padding.Left, root.Padding.Top,
+                ClientSize.Width - root.Padding.Left - root.Padding.Right, ClientSize.Height - root.Padding.Top - root.Padding.Bottom), true);
+        }
+
+        public void BeginInit() { initializing++; }
+
+        public void EndInit()
+        {
+            if (initializing > 0) initializing--;
+            PerformLayout();
+        }
+    }
+}

@@ -1,0 +1,63 @@
+// Stand-in for DevExpress DevExpress.XtraLayout.LayoutControlItem, written from this project's callers.
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace DevExpress.XtraLayout
+{
+    /// <summary>A layout cell holding one control, with its caption on the left.</summary>
+    public class LayoutControlItem : BaseLayoutItem
+    {
+        Control control;
+        Label caption;
+
+        public LayoutControlItem() { }
+        public LayoutControlItem(LayoutControl layoutControl, Control control)
+        {
+            Control = control;
+            if (layoutControl != null)
+            {
+                if (control != null && control.Parent != layoutControl) layoutControl.Controls.Add(control);
+                layoutControl.Root.AddItem(this);
+            }
+        }
+
+        public Control Control { get { return control; } set { control = value; Relayout(); } }
+
+        public ContentAlignment ControlAlignment { get; set; }
+
+        internal override void Arrange(LayoutControl owner, Rectangle bounds, bool visible)
+        {
+            bool showText = visible && TextVisible && !string.IsNullOrEmpty(Text);
+            if (showText && caption == null)
+            {
+                caption = new Label { AutoSize = false, TextAlign = ContentAlignment.MiddleLeft, BackColor = Color.Transparent };
+                owner.Controls.Add(caption);
+            }
+            var inner = new Rectangle(bounds.X + Padding.Left, bounds.Y + Padding.Top, bounds.Width - Padding.Left - Padding.Right, bounds.Height - Padding.Top - Padding.Bottom);
+            if (caption != null)
+            {
+                caption.Visible = showText;
+                if (showText)
+                {
+                    caption.Text = Text;
+                    AppearanceItemCaption.ApplyTo(caption);
+                    int w = TextSize.Width > 0 ? TextSize.Width : TextRenderer.MeasureText(Text, caption.Font).Width;
+                    caption.Bounds = new Rectangle(inner.X, inner.Y, w, Math.Min(inner.Height, Math.Max(20, caption.Font.Height + 4)));
+                    inner = new Rectangle(inner.X + w + TextToControlDistance, inner.Y, Math.Max(0, inner.Width - w - TextToControlDistance), inner.Height);
+                }
+            }
+            if (control == null) return;
+            control.Visible = visible;
+            if (!visible) return;
+            int h = inner.Height;
+            if (LayoutControl.KeepsHeight(control)) h = Math.Min(h, control.Height);
+            control.Bounds = new Rectangle(inner.X, inner.Y, Math.Max(0, inner.Width), Math.Max(0, h));
+        }
+
+        static class Math
+        {
+            public static int Min(int a, int b) { return a < b ? a : b; }
+            public static int Max(int a, int b) { return a > b ? a : b; }
+        }
+    }
+}
