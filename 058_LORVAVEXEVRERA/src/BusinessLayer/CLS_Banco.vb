@@ -30,8 +30,8 @@ Public Class CLS_Banco
         For j As Integer = 0 To 17 - 1
             suma += Val(CC_CLABE_T1(j))
         Next
-        ' The sum of those units digits, reduced mod 10, so the result is always 0 to 9.
-        Return suma Mod 10
+        ' The check digit is what brings that sum up to a multiple of 10, so it is always 0 to 9.
+        Return (10 - suma Mod 10) Mod 10
     End Function
 
     Public Function HideCreditCardDigits(CreditCardNumber As String) As String

@@ -176,7 +176,7 @@ Namespace BusinessLayer
                     ' Catalog=Main;User Id=app;Password=pw".
                     _systemConnectionString = String.Format("Data Source={0};Initial Catalog={3};User Id={1};Password={2}", _server.Trim, _username.Trim, _password.Trim, _dbSystem.Trim)
                 Else
-                    _systemConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _dbSystem.Trim, _server.Trim)
+                    _systemConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _server.Trim, _dbSystem.Trim)
                 End If
             End Set
         End Property
@@ -194,7 +194,7 @@ Namespace BusinessLayer
                 If Not String.IsNullOrEmpty(_username) Then
                     _passConnectionString = String.Format("Data Source={0};Initial Catalog={3};User Id={1};Password={2}", _serverPassword.Trim, _usernamePassword.Trim, _passwordPassword.Trim, _dbPass.Trim)
                 Else
-                    _passConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _dbPass.Trim, _serverPassword.Trim)
+                    _passConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _serverPassword.Trim, _dbPass.Trim)
                 End If
             End Set
         End Property
@@ -212,7 +212,7 @@ Namespace BusinessLayer
                 If Not String.IsNullOrEmpty(_username) Then
                     _estuderConnectionString = String.Format("Data Source={0};Initial Catalog={3};User Id={1};Password={2}", _serverEstuder.Trim, _usernameEstuder.Trim, _passwordEstuder.Trim, _dbEstuder.Trim)
                 Else
-                    _estuderConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _dbEstuder.Trim, _serverEstuder.Trim)
+                    _estuderConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _serverEstuder.Trim, _dbEstuder.Trim)
                 End If
             End Set
         End Property
@@ -426,7 +426,7 @@ Namespace BusinessLayer
             If Not String.IsNullOrEmpty(_username) Then
                 _systemConnectionString = String.Format("Data Source={0};Initial Catalog={3};User Id={1};Password={2}", _server.Trim, _username.Trim, _password.Trim, _dbSystem.Trim)
             Else
-                _systemConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _dbSystem.Trim, _server.Trim)
+                _systemConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _server.Trim, _dbSystem.Trim)
             End If
             ' The pass credentials are copied from the main ones only while ServerPassword is
             ' blank. Once it holds a value, later changes to Server, Username or Password no
@@ -441,7 +441,7 @@ Namespace BusinessLayer
             If Not String.IsNullOrEmpty(_usernamePassword) Then
                 _passConnectionString = String.Format("Data Source={0};Initial Catalog={3};User Id={1};Password={2}", _serverPassword.Trim, _usernamePassword.Trim, _passwordPassword.Trim, _dbPass.Trim)
             Else
-                _passConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _dbPass.Trim, _serverPassword.Trim)
+                _passConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _serverPassword.Trim, _dbPass.Trim)
             End If
             ' This fallback works the same way as the pass block above: it applies only while
             ' ServerEstuder is blank, and it replaces all three estuder values.
@@ -453,7 +453,7 @@ Namespace BusinessLayer
             If Not String.IsNullOrEmpty(_usernameEstuder) Then
                 _estuderConnectionString = String.Format("Data Source={0};Initial Catalog={3};User Id={1};Password={2}", _serverEstuder.Trim, _usernameEstuder.Trim, _passwordEstuder.Trim, _dbEstuder.Trim)
             Else
-                _estuderConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _dbEstuder.Trim, _serverEstuder.Trim)
+                _estuderConnectionString = String.Format("Data Source={0};Initial Catalog={1};Integrated Security=True", _serverEstuder.Trim, _dbEstuder.Trim)
             End If
         End Sub
 
@@ -598,28 +598,28 @@ Namespace BusinessLayer
         End Function
 
         Private Sub SaveNodes()
-            SetNodeValue("configuration.settings.connectionStrings", "cs_sist", EncryptBase64(_server))
-            SetNodeValue("configuration.settings.connectionStrings", "cs_pass", EncryptBase64(_username))
-            SetNodeValue("configuration.settings.connectionStrings", "cs_estuder", EncryptBase64(_password))
-            SetNodeValue("configuration.settings.connectionStrings", "cs_license", EncryptBase64(_serverPassword))
-            SetNodeValue("configuration.settings.connectionStrings", "CONN_STRING_CFD", EncryptBase64(_usernamePassword))
-            SetNodeValue("configuration.settings.connectionStrings", "Server", EncryptBase64(_passwordPassword))
-            SetNodeValue("configuration.settings.connectionStrings", "Username", EncryptBase64(_serverEstuder))
-            SetNodeValue("configuration.settings.connectionStrings", "Password", EncryptBase64(_usernameEstuder))
-            SetNodeValue("configuration.settings.connectionStrings", "ServerPassword", EncryptBase64(_passwordEstuder))
-            SetNodeValue("configuration.settings.connectionStrings", "UsernamePassword", EncryptBase64(_dbSystem))
-            SetNodeValue("configuration.settings.connectionStrings", "PasswordPassword", EncryptBase64(_dbPass))
-            SetNodeValue("configuration.settings.connectionStrings", "ServerEstuder", EncryptBase64(_dbEstuder))
-            SetNodeValue("configuration.settings.connectionStrings", "UsernameEstuder", EncryptBase64(_licenseCode))
-            SetNodeValue("configuration.settings.connectionStrings", "PasswordEstuder", EncryptBase64(_projectCode))
-            SetNodeValue("configuration.settings.connectionStrings", "DbSystem", EncryptBase64(_projectName))
-            SetNodeValue("configuration.settings.connectionStrings", "DbPass", EncryptBase64(_licenseObjectId))
-            SetNodeValue("configuration.settings.connectionStrings", "DbEstuder", EncryptBase64(_licenseSerial))
+            SetNodeValue("config/settings", "cs_sist", EncryptBase64(_server))
+            SetNodeValue("config/settings", "cs_pass", EncryptBase64(_username))
+            SetNodeValue("config/settings", "cs_estuder", EncryptBase64(_password))
+            SetNodeValue("config/settings", "cs_license", EncryptBase64(_serverPassword))
+            SetNodeValue("config/settings", "CONN_STRING_CFD", EncryptBase64(_usernamePassword))
+            SetNodeValue("config/settings", "Server", EncryptBase64(_passwordPassword))
+            SetNodeValue("config/settings", "Username", EncryptBase64(_serverEstuder))
+            SetNodeValue("config/settings", "Password", EncryptBase64(_usernameEstuder))
+            SetNodeValue("config/settings", "ServerPassword", EncryptBase64(_passwordEstuder))
+            SetNodeValue("config/settings", "UsernamePassword", EncryptBase64(_dbSystem))
+            SetNodeValue("config/settings", "PasswordPassword", EncryptBase64(_dbPass))
+            SetNodeValue("config/settings", "ServerEstuder", EncryptBase64(_dbEstuder))
+            SetNodeValue("config/settings", "UsernameEstuder", EncryptBase64(_licenseCode))
+            SetNodeValue("config/settings", "PasswordEstuder", EncryptBase64(_projectCode))
+            SetNodeValue("config/settings", "DbSystem", EncryptBase64(_projectName))
+            SetNodeValue("config/settings", "DbPass", EncryptBase64(_licenseObjectId))
+            SetNodeValue("config/settings", "DbEstuder", EncryptBase64(_licenseSerial))
 
-            SetNodeValue("configuration.license", "cs_sist", EncryptBase64(_licenseServer))
-            SetNodeValue("configuration.license", "cs_pass", EncryptBase64(_licenseUsername))
-            SetNodeValue("configuration.license", "cs_estuder", EncryptBase64(_licensePassword))
-            SetNodeValue("configuration.license", "DbLicense", EncryptBase64(_dbLicense))
+            SetNodeValue("config/license", "cs_sist", EncryptBase64(_licenseServer))
+            SetNodeValue("config/license", "cs_pass", EncryptBase64(_licenseUsername))
+            SetNodeValue("config/license", "cs_estuder", EncryptBase64(_licensePassword))
+            SetNodeValue("config/license", "DbLicense", EncryptBase64(_dbLicense))
         End Sub
 
         Private Sub ReadConfigurationNodes()
@@ -627,71 +627,71 @@ Namespace BusinessLayer
 
             ' A missing or undecryptable value becomes String.Empty and overwrites the field. An
             ' empty server for pass or estuder then triggers the fallback to the main values.
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "cs_sist", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "cs_sist", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _server = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "cs_pass", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "cs_pass", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _username = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "cs_estuder", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "cs_estuder", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _password = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "cs_license", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "cs_license", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _serverPassword = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "CONN_STRING_CFD", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "CONN_STRING_CFD", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _usernamePassword = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "Server", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "Server", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _passwordPassword = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "Username", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "Username", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _serverEstuder = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "Password", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "Password", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _usernameEstuder = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "ServerPassword", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "ServerPassword", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _passwordEstuder = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "UsernamePassword", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "UsernamePassword", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _dbSystem = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "PasswordPassword", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "PasswordPassword", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _dbPass = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "ServerEstuder", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "ServerEstuder", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _dbEstuder = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "UsernameEstuder", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "UsernameEstuder", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _licenseCode = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "PasswordEstuder", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "PasswordEstuder", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _projectCode = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "DbSystem", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "DbSystem", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _projectName = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "DbPass", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "DbPass", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _licenseObjectId = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.settings.connectionStrings", "DbEstuder", String.Empty)
+            StrXml = GetNodeDefaultValue("config/settings", "DbEstuder", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _licenseSerial = StrXml
 
@@ -700,19 +700,19 @@ Namespace BusinessLayer
             ' do not affect these strings.
             Me.SetConnectionStrings()
 
-            StrXml = GetNodeDefaultValue("configuration.license", "cs_sist", String.Empty)
+            StrXml = GetNodeDefaultValue("config/license", "cs_sist", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _licenseServer = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.license", "cs_pass", String.Empty)
+            StrXml = GetNodeDefaultValue("config/license", "cs_pass", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _licenseUsername = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.license", "cs_estuder", String.Empty)
+            StrXml = GetNodeDefaultValue("config/license", "cs_estuder", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _licensePassword = StrXml
 
-            StrXml = GetNodeDefaultValue("configuration.license", "DbLicense", String.Empty)
+            StrXml = GetNodeDefaultValue("config/license", "DbLicense", String.Empty)
             StrXml = DecryptBase64(StrXml)
             _dbLicense = StrXml
 

@@ -63,14 +63,14 @@ Namespace BusinessLayer
                         ' stays "cinco mil".
                         If value Mod 1000 Then Num2Text = Num2Text & " " & Num2Text(value Mod 1000)
                     Case 1000000 : Num2Text = "un millón"
-                    Case Is < 2000000 : Num2Text = "un millones " & Num2Text(value Mod 1000000)
+                    Case Is < 2000000 : Num2Text = "un millón " & Num2Text(value Mod 1000000)
                     Case Is < 1000000000000
                         ' 2,500,000 gives "dos millones quinientos mil".
                         Num2Text = Num2Text(Int(value / 1000000)) & " millones"
                         If (value - Int(value / 1000000) * 1000000) Then Num2Text = Num2Text & " " & Num2Text(value - Int(value / 1000000) * 1000000)
                     ' Billón here means 10^12 (long scale).
                     Case 1000000000000 : Num2Text = "un billón"
-                    Case Is < 2000000000000 : Num2Text = "un billones " & Num2Text(value - Int(value / 1000000000000) * 1000000000000)
+                    Case Is < 2000000000000 : Num2Text = "un billón " & Num2Text(value - Int(value / 1000000000000) * 1000000000000)
                     Case Else
                         Num2Text = Num2Text(Int(value / 1000000000000)) & " billones"
                         If (value - Int(value / 1000000000000) * 1000000000000) Then Num2Text = Num2Text & " " & Num2Text(value - Int(value / 1000000000000) * 1000000000000)
