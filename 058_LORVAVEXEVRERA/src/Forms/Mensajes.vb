@@ -1,3 +1,4 @@
+Imports System.Data.SqlClient
 Imports LORVAVEX.EVRERA.Classes
 Imports LORVAVEX.EVRERA.DataAccess
 
@@ -23,7 +24,13 @@ Namespace Forms
             MyBase.OnLoad(e)
             Dim Parametros As New Hashtable From {{"@ID", m_Usuario.ID}}
             grdMensajes.DataSource = SqlHelper.ExecuteDatatable("SELECT * FROM TR_MENSAJE WHERE USR_MSJ_ID = @ID AND ENTREGADO = 0", Parametros, [GLOBAL].CONFIG.PassConnectionString, 30)
-            SqlHelper.ExecuteDatatable("UPDATE TR_MENSAJE SET ENTREGADO = 1 WHERE USR_MSJ_ID = @ID AND ENTREGADO = 0", Parametros, [GLOBAL].CONFIG.PassConnectionString, 30)
+            Using Connection As New SqlConnection([GLOBAL].CONFIG.PassConnectionString)
+                Connection.Open()
+                Using Command As New SqlCommand("UPDATE TR_MENSAJE SET ENTREGADO = 1 WHERE USR_MSJ_ID = @ID AND ENTREGADO = 0", Connection)
+                    Command.Parameters.AddWithValue("@ID", m_Usuario.ID)
+                    SqlHelper.ExecuteNonQuery(Command, [GLOBAL].CONFIG.PassConnectionString)
+                End Using
+            End Using
         End Sub
     End Class
 End Namespace
