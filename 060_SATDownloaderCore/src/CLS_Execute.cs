@@ -135,7 +135,7 @@ public class CLS_Execute
             downloadInfo.CerFolder = Path.Combine(Environment.CurrentDirectory, "Temp");
             // The certificate folder is filled locally only when Lorvavex.sys exists in the working
             // directory.
-            Fiel.DownloadLocal(downloadInfo.CerFolder);
+            new Fiel(new SQLFunctions(SysFunctions.Global)).DownloadLocal(downloadInfo.CerFolder);
         }
 
         return downloadInfo;

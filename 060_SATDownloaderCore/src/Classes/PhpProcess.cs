@@ -1,11 +1,12 @@
 using SATDownloaderCore.Entities;
+using SATDownloaderCore.Entities.Enums;
 using System;
 using System.Diagnostics;
 using System.IO;
 
 namespace SATDownloaderCore.Classes
 {
-    public static class PhpProcess
+    public class PhpProcess
     {
         /// <summary>
         /// Paths are relative, so FileInfo resolves them against the process's current directory;
@@ -16,10 +17,39 @@ namespace SATDownloaderCore.Classes
         private const string _scriptUUIDFileName = @"scripts\uuid.php";
         private const string _phpFileName = @"php\php.exe";
 
-        public static string RunProcess(DownloadInfo downloadInfo, bool isCiecAuth, bool isCancellated)
+        /// <summary>
+        /// Folder that holds php\php.exe and scripts\; the static members use the current directory.
+        /// </summary>
+        private readonly string _executionPath;
+
+        public PhpProcess(string executionPath)
         {
-            var parameters = GetParameters(downloadInfo, isCiecAuth, isCancellated);
+            _executionPath = executionPath;
+        }
+
+        /// <summary>
+        /// isDailyDownload is taken in the callers' form; no caller passes true and the scripts get
+        /// nothing for it.
+        /// </summary>
+        public static string RunProcess(DownloadInfo downloadInfo, bool isCiecAuth = false, bool downloadCanceled = false, bool isDailyDownload = false)
+        {
+            var parameters = GetParameters(downloadInfo, isCiecAuth, downloadCanceled, Environment.CurrentDirectory, downloadInfo.TypeDownloand.ToString());
             return RunProcess(parameters);
+        }
+
+        /// <summary>
+        /// Runs the scripts under the execution path. The script gets DownloadType by name
+        /// (OnlyCfdi, OnlyCanceled, Both); a run longer than timeInMinutes is stopped.
+        /// </summary>
+        public string RunProcess(DownloadInfo downloadInfo, bool isCiecAuth, bool isCancellated, int timeInMinutes)
+        {
+            var parameters = GetParameters(downloadInfo, isCiecAuth, isCancellated, _executionPath, downloadInfo.DownloadType.ToString());
+            return RunProcess(parameters, timeInMinutes);
+        }
+
+        public string RunProcess(string parameters, int timeInMinutes)
+        {
+            return RunProcess(parameters, _executionPath, timeInMinutes);
         }
 
         /// <summary>
@@ -28,7 +58,15 @@ namespace SATDownloaderCore.Classes
         /// </summary>
         public static string RunProcess(string parameters)
         {
-            var phpPrefix = new FileInfo(_phpFileName).FullName + " ";
+            return RunProcess(parameters, Environment.CurrentDirectory, 0);
+        }
+
+        /// <summary>
+        /// timeInMinutes 0 waits for the process however long it runs.
+        /// </summary>
+        private static string RunProcess(string parameters, string basePath, int timeInMinutes)
+        {
+            var phpPrefix = new FileInfo(Path.Combine(basePath, _phpFileName)).FullName + " ";
             var process = new Process();
             if (parameters != null && parameters.StartsWith(phpPrefix, StringComparison.OrdinalIgnoreCase))
             {
@@ -47,12 +85,18 @@ namespace SATDownloaderCore.Classes
             process.StartInfo.UseShellExecute = false;
             process.StartInfo.RedirectStandardOutput = true;
             process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-            process.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
+            process.StartInfo.WorkingDirectory = basePath;
             process.StartInfo.CreateNoWindow = true;
             process.Start();
             // Reads all output before WaitForExit; waiting first can block if the child fills the
             // output pipe.
-            var result = process.StandardOutput.ReadToEnd();
+            var output = process.StandardOutput.ReadToEndAsync();
+            if (timeInMinutes > 0 && !process.WaitForExit(timeInMinutes * 60000))
+            {
+                process.Kill();
+                throw new TimeoutException($"ERROR: el proceso de descarga no terminó en {timeInMinutes} minutos.");
+            }
+            var result = output.Result;
             process.WaitForExit();
             return result;
         }
@@ -61,10 +105,10 @@ namespace SATDownloaderCore.Classes
         /// Builds: php script "start" "end" emitted received "output" then either "rfc" "ciec" or
         /// "cerFolder", then "type".
         /// </summary>
-        private static string GetParameters(DownloadInfo downloadInfo, bool isCiecAuth, bool isCancellated)
+        private static string GetParameters(DownloadInfo downloadInfo, bool isCiecAuth, bool isCancellated, string basePath, string downloadType)
         {
-            var phpPath = new FileInfo(_phpFileName).FullName;
-            var scriptPath = isCancellated ? new FileInfo(_scriptCancellatedFileName).FullName : new FileInfo(_scriptFileName).FullName;
+            var phpPath = new FileInfo(Path.Combine(basePath, _phpFileName)).FullName;
+            var scriptPath = isCancellated ? new FileInfo(Path.Combine(basePath, _scriptCancellatedFileName)).FullName : new FileInfo(Path.Combine(basePath, _scriptFileName)).FullName;
             // Dates go to the script as day first, 24-hour, e.g. 05-03-2024 14:30:00.
             var startDate = downloadInfo.StartDate.ToString("dd-MM-yyyy HH:mm:ss");
             var endDate = downloadInfo.EndDate.ToString("dd-MM-yyyy HH:mm:ss");
@@ -88,7 +132,7 @@ namespace SATDownloaderCore.Classes
                 parameters += "\"" + Escape(cerPath) + "\"";
             }
             // The enum is written by name (XML, METADATOS, AMBOS), not by number.
-            parameters += string.Format(" \"{0}\"", downloadInfo.TypeDownloand);
+            parameters += string.Format(" \"{0}\"", downloadType);
             return parameters;
         }
 
@@ -106,8 +150,21 @@ namespace SATDownloaderCore.Classes
 
         public static string GetUUIDParameters(string uuidFile, bool isEmited, string outputPath, string cerPath)
         {
-            var phpPath = new FileInfo(_phpFileName).FullName;
-            var scriptPath = new FileInfo(_scriptUUIDFileName).FullName;
+            return GetUUIDParameters(uuidFile, isEmited, outputPath, cerPath, Environment.CurrentDirectory);
+        }
+
+        /// <summary>
+        /// Same command line under the execution path, with the download type by name at the end.
+        /// </summary>
+        public string GetUUIDParameters(string uuidFile, bool isEmited, string outputPath, string cerPath, DownloadType downloadType)
+        {
+            return GetUUIDParameters(uuidFile, isEmited, outputPath, cerPath, _executionPath) + string.Format(" \"{0}\"", downloadType);
+        }
+
+        private static string GetUUIDParameters(string uuidFile, bool isEmited, string outputPath, string cerPath, string basePath)
+        {
+            var phpPath = new FileInfo(Path.Combine(basePath, _phpFileName)).FullName;
+            var scriptPath = new FileInfo(Path.Combine(basePath, _scriptUUIDFileName)).FullName;
             if (string.IsNullOrEmpty(outputPath?.Trim())) throw new Exception("Se requiere definir la ruta donde almacenar los archivos.");
             VerifyFolder(outputPath);
             if (string.IsNullOrEmpty(cerPath?.Trim())) throw new Exception("Se requiere definir la ruta donde se recuperaran los archivos de la FIEL.");

@@ -4,8 +4,46 @@ using System.Data.SqlClient;
 
 namespace SATDownloaderCore.Classes
 {
-    public static class SQLFunctions
+    public class SQLFunctions
     {
+        /// <summary>
+        /// The static members run on the project that SysFunctions configured; an instance runs on
+        /// the project it is given.
+        /// </summary>
+        private static Global Global => SysFunctions.Global;
+
+        private readonly Global _global;
+
+        public SQLFunctions(Global global)
+        {
+            _global = global;
+        }
+
+        internal object ExecuteScalarOnProject(string query)
+        {
+            return ExecuteScalar(query, _global.EbookConnectionString);
+        }
+
+        internal object ExecuteNonQueryOnProject(SqlCommand command)
+        {
+            try
+            {
+                using (SqlConnection connection = new SqlConnection(_global.EbookConnectionString))
+                {
+                    connection.Open();
+                    command.Connection = connection;
+                    command.CommandTimeout = 999;
+                    return command.ExecuteNonQuery();
+                }
+            }
+            catch (Exception ex)
+            {
+                var errorMessage = string.Format("Error: {1}. Al intentar ejecutar el siguiente query: {0} - ExecuteNonQuery", command.CommandText, ex.Message);
+                Console.WriteLine(errorMessage);
+                throw new Exception(errorMessage);
+            }
+        }
+
         public static DataTable ExecuteDataTable(string query)
         {
             // Overloads without a connection string use Global.EbookConnectionString, which must

@@ -13,6 +13,11 @@ namespace SATDownloaderCore.Classes
         private const string _lorvavexSysFileName = "Lorvavex.sys";
 
         /// <summary>
+        /// The project that ConfigureConnectionString sets up and the static members run on.
+        /// </summary>
+        public static Global Global { get; } = new Global();
+
+        /// <summary>
         /// The local Projects.sys wins; the web service is asked only when either connection string
         /// is still empty afterwards.
         /// </summary>

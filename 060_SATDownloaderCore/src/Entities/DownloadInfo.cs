@@ -1,4 +1,5 @@
 using System;
+using SATDownloaderCore.Entities.Enums;
 
 namespace SATDownloaderCore.Entities
 {
@@ -19,5 +20,9 @@ namespace SATDownloaderCore.Entities
         public string Rfc { get; set; }
         public string Ciec { get; set; }
         public TypeDownloand TypeDownloand { get; set; }
+        /// <summary>
+        /// What the scripts run by a PhpProcess instance download.
+        /// </summary>
+        public DownloadType DownloadType { get; set; }
     }
 }

@@ -281,26 +281,26 @@ namespace SATDownloaderCore.LicenseService2012 {
         }
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
-        GetConsoftConnectionInfoResponse ServiceSoap.GetConsoftConnectionInfo(GetConsoftConnectionInfoRequest request) {
-            return base.Channel.GetConsoftConnectionInfo(request);
+        GetMinetraConnectionInfoResponse ServiceSoap.GetMinetraConnectionInfo(GetMinetraConnectionInfoRequest request) {
+            return base.Channel.GetMinetraConnectionInfo(request);
         }
         
-        public CLS_ServerInfo GetConsoftConnectionInfo(AuthSoapHd AuthSoapHd) {
-            GetConsoftConnectionInfoRequest inValue = new GetConsoftConnectionInfoRequest();
+        public CLS_ServerInfo GetMinetraConnectionInfo(AuthSoapHd AuthSoapHd) {
+            GetMinetraConnectionInfoRequest inValue = new GetMinetraConnectionInfoRequest();
             inValue.AuthSoapHd = AuthSoapHd;
-            GetConsoftConnectionInfoResponse retVal = ((ServiceSoap)(this)).GetConsoftConnectionInfo(inValue);
-            return retVal.GetConsoftConnectionInfoResult;
+            GetMinetraConnectionInfoResponse retVal = ((ServiceSoap)(this)).GetMinetraConnectionInfo(inValue);
+            return retVal.GetMinetraConnectionInfoResult;
         }
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
-        System.Threading.Tasks.Task<GetConsoftConnectionInfoResponse> ServiceSoap.GetConsoftConnectionInfoAsync(GetConsoftConnectionInfoRequest request) {
-            return base.Channel.GetConsoftConnectionInfoAsync(request);
+        System.Threading.Tasks.Task<GetMinetraConnectionInfoResponse> ServiceSoap.GetMinetraConnectionInfoAsync(GetMinetraConnectionInfoRequest request) {
+            return base.Channel.GetMinetraConnectionInfoAsync(request);
         }
         
-        public System.Threading.Tasks.Task<GetConsoftConnectionInfoResponse> GetConsoftConnectionInfoAsync(AuthSoapHd AuthSoapHd) {
-            GetConsoftConnectionInfoRequest inValue = new GetConsoftConnectionInfoRequest();
+        public System.Threading.Tasks.Task<GetMinetraConnectionInfoResponse> GetMinetraConnectionInfoAsync(AuthSoapHd AuthSoapHd) {
+            GetMinetraConnectionInfoRequest inValue = new GetMinetraConnectionInfoRequest();
             inValue.AuthSoapHd = AuthSoapHd;
-            return ((ServiceSoap)(this)).GetConsoftConnectionInfoAsync(inValue);
+            return ((ServiceSoap)(this)).GetMinetraConnectionInfoAsync(inValue);
         }
         
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
