@@ -393,10 +393,10 @@ namespace AuditaNET.Forms.SATWSProcess
                     // The connection configuration and the Global project values are set before
                     // the download runs, from the same project as strConnection.
                     SysFunctions.ConfigureConnectionString();
-                    Global.EbookConnectionString = CLS_Solicitud_BAL.GetConnectionStringByProjectId(ProjectId);
-                    Global.PasswordConnectionString = CLS_Solicitud_BAL.GetConnectionStringPass(ProjectId);
-                    Global.ProjectName = ProjectsLookUpEdit.Text;
-                    Global.ProjectId = ProjectId;
+                    SysFunctions.Global.EbookConnectionString = CLS_Solicitud_BAL.GetConnectionStringByProjectId(ProjectId);
+                    SysFunctions.Global.PasswordConnectionString = CLS_Solicitud_BAL.GetConnectionStringPass(ProjectId);
+                    SysFunctions.Global.ProjectName = ProjectsLookUpEdit.Text;
+                    SysFunctions.Global.ProjectId = ProjectId;
                 }
                 else if (CLS_Funciones.EsMultiEmpresaByProjectsSys())
                 {
@@ -409,10 +409,10 @@ namespace AuditaNET.Forms.SATWSProcess
                     gPHPMetadatosSATBAL = new CLS_PHPMetadatos_BAL(strConnection);
 
                     SysFunctions.ConfigureConnectionString();
-                    Global.EbookConnectionString = strConnection;
-                    Global.PasswordConnectionString = ProjImpoPass?["ConnectionString"]?.ToString();
-                    Global.ProjectName = ProjImpo?["PROJECTNAME"]?.ToString();
-                    Global.ProjectId = ProjectId;
+                    SysFunctions.Global.EbookConnectionString = strConnection;
+                    SysFunctions.Global.PasswordConnectionString = ProjImpoPass?["ConnectionString"]?.ToString();
+                    SysFunctions.Global.ProjectName = ProjImpo?["PROJECTNAME"]?.ToString();
+                    SysFunctions.Global.ProjectId = ProjectId;
                 }
                 else
                 {
@@ -420,10 +420,10 @@ namespace AuditaNET.Forms.SATWSProcess
                     strConnection = CONFIG.SystemConnectionString;
 
                     SysFunctions.ConfigureConnectionString();
-                    Global.EbookConnectionString = CONFIG.SystemConnectionString;
-                    Global.PasswordConnectionString = CONFIG.CONN_STRING_PASS;
-                    Global.ProjectName = CONFIG.ProjectName;
-                    Global.ProjectId = Convert.ToInt32(CONFIG.ProjectCode);
+                    SysFunctions.Global.EbookConnectionString = CONFIG.SystemConnectionString;
+                    SysFunctions.Global.PasswordConnectionString = CONFIG.CONN_STRING_PASS;
+                    SysFunctions.Global.ProjectName = CONFIG.ProjectName;
+                    SysFunctions.Global.ProjectId = Convert.ToInt32(CONFIG.ProjectCode);
                 }
                 
                 CompanyBAL = new CLS_CompaniaBAL();
@@ -476,7 +476,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
                     // The certificate files are written under TempPHP\FIEL, which the finally
                     // block deletes together with TempPHP.
-                    Fiel.DownloadLocal(DescargaInfo.CerFolder);
+                    new Fiel(new SQLFunctions(SysFunctions.Global)).DownloadLocal(DescargaInfo.CerFolder);
 
                     // Returning here still runs the finally block, so cleanup and the re-query
                     // happen on success too.
