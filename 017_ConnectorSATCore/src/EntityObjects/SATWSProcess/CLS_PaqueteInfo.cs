@@ -1,0 +1,9 @@
+using ConnectorSATCore.EntityObjects.Interfaces;
+
+namespace ConnectorSATCore.EntityObjects.SATWSProcess
+{
+    public class CLS_PaqueteInfo : IPaquete
+    {
+        public string IdPaquete { get; set; }
+    }
+}
