@@ -200,10 +200,24 @@ namespace ConnectorSATCore.BusinessLayer
         #region - Download -
 
         /// <summary>
-        /// Downloads one package into rootPath as "&lt;IdPaquete&gt;.zip". A failure is written to
-        /// errMsg and the result carries the SAT's code and message.
+        /// Downloads one package into rootPath as "&lt;IdPaquete&gt;.zip". A failure, or a package the
+        /// SAT sent no content for, is written to errMsg; the result carries the SAT's code and
+        /// message.
         /// </summary>
         public IDescarga DownloadFromSWSATOneByOne(ISolicitud solicitud, string rootPath, ref string errMsg, IPaquete paquete)
+        {
+            return Download(solicitud, rootPath, ref errMsg, paquete, true);
+        }
+
+        /// <summary>
+        /// Same download; a package the SAT sent no content for gives null and no error.
+        /// </summary>
+        public IDescarga DownloadFromSWSATOneByOneNew(ISolicitud solicitud, string rootPath, ref string errMsg, IPaquete paquete)
+        {
+            return Download(solicitud, rootPath, ref errMsg, paquete, false);
+        }
+
+        private IDescarga Download(ISolicitud solicitud, string rootPath, ref string errMsg, IPaquete paquete, bool emptyIsError)
         {
             var descarga = new CLS_DescargaInfo
             {
@@ -230,6 +244,8 @@ namespace ConnectorSATCore.BusinessLayer
                 string content = response.Descendants().FirstOrDefault(x => x.Name.LocalName == "Paquete")?.Value;
                 if (string.IsNullOrWhiteSpace(content))
                 {
+                    if (!emptyIsError)
+                        return null;
                     errMsg = string.Format("{0} - {1}", descarga.CodEstatus, descarga.Mensaje);
                     return descarga;
                 }
@@ -245,15 +261,6 @@ namespace ConnectorSATCore.BusinessLayer
                 RaiseError("DownloadFromSWSAT: " + ex.Message);
             }
             return descarga;
-        }
-
-        /// <summary>
-        /// Same download; a package the SAT sent no content for gives null instead of a result.
-        /// </summary>
-        public IDescarga DownloadFromSWSATOneByOneNew(ISolicitud solicitud, string rootPath, ref string errMsg, IPaquete paquete)
-        {
-            IDescarga descarga = DownloadFromSWSATOneByOne(solicitud, rootPath, ref errMsg, paquete);
-            return string.IsNullOrWhiteSpace(descarga.RutaZip) && string.IsNullOrWhiteSpace(errMsg) ? null : descarga;
         }
 
         #endregion - Download -
