@@ -65,7 +65,7 @@ namespace NorlaTix.Tests
 
         public string ConnectionString(string database)
         {
-            return string.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=sa;", Port, database);
+            return string.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=StandIn#1;", Port, database);
         }
 
         private static string FindRepositoryRoot()
