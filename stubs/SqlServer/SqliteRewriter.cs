@@ -2,7 +2,7 @@
 // that the programs' SQL sends are handled: [names], N'...', dbo. and [db].[dbo]. prefixes, TOP n,
 // COLLATE, ISNULL, GETDATE, LEFT/RIGHT, CONVERT/CAST, DATEADD-style date parts, SCOPE_IDENTITY and
 // @@IDENTITY, OBJECT_ID, table hints, '+' joining strings, INFORMATION_SCHEMA views and the
-// CREATE TABLE forms (IDENTITY, (MAX), CLUSTERED, ON [PRIMARY]).
+// CREATE TABLE forms (IDENTITY, (MAX), CLUSTERED, ON [PRIMARY]), DELETE without FROM, INSERT without INTO.
 namespace SqlServerStandIn;
 
 sealed class SqliteRewriter
@@ -27,6 +27,9 @@ sealed class SqliteRewriter
     public string Rewrite(List<Tok> toks)
     {
         var t = Names(toks);
+        // T-SQL lets DELETE go without FROM and INSERT without INTO
+        if (t.Count > 1 && t[0].Is("DELETE") && !t[1].Is("FROM")) t.Insert(1, new Tok(TK.Word, "FROM"));
+        if (t.Count > 1 && t[0].Is("INSERT") && !t[1].Is("INTO")) t.Insert(1, new Tok(TK.Word, "INTO"));
         if (t.Count > 2 && t[0].Is("CREATE") && t[1].Is("TABLE")) t = CreateTable(t);
         else if (t.Count > 3 && t[0].Is("ALTER") && t[1].Is("TABLE") && t.Any(x => x.Is("ADD"))) t = AlterAdd(t);
         t = Functions(t);
