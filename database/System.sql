@@ -78,3 +78,40 @@ CREATE TABLE clmprocnasa_tipo_archivo (
     DELETEDITEM INT NOT NULL DEFAULT 0
 )
 GO
+
+-- NorlaTix (034) document storage: where each book field keeps its files (a row with BookId 0
+-- and FieldName '' is the default; ConnectionType LEGACY, DATABASE or AZUREBLOB; ConnectionString
+-- is stored AES-encrypted by NorlaTix) and the log of the stored files (LogTableName, by default
+-- StorageFiles; NUM_DOC turns negative when a file is deleted).
+CREATE TABLE StorageFileConfigurations (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    BookId INT NOT NULL DEFAULT 0,
+    FieldName NVARCHAR(128) NOT NULL DEFAULT '',
+    ConnectionType NVARCHAR(20) NOT NULL,
+    ConnectionString NVARCHAR(MAX) NULL,
+    ContainerName NVARCHAR(128) NULL,
+    LogTableName NVARCHAR(128) NOT NULL DEFAULT 'StorageFiles'
+)
+GO
+
+CREATE TABLE StorageFiles (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    NUM_DOC INT NOT NULL,
+    USUARIO NVARCHAR(50) NULL,
+    [FileName] NVARCHAR(260) NULL,
+    BookId INT NOT NULL,
+    FieldName NVARCHAR(128) NULL,
+    DocumentId INT NOT NULL DEFAULT 0,
+    FileSize FLOAT NULL,
+    FileExtension NVARCHAR(20) NULL,
+    ConnectionType NVARCHAR(20) NULL,
+    ConnectionString NVARCHAR(MAX) NULL,
+    ULTIMOUSR NVARCHAR(50) NULL,
+    BookSection NVARCHAR(10) NULL,
+    ContainerName NVARCHAR(128) NULL,
+    NumericId INT NULL,
+    StringId NVARCHAR(100) NULL,
+    FHA_ALTA DATETIME NULL,
+    FHA_CAMBIO DATETIME NULL
+)
+GO

@@ -21,7 +21,7 @@ namespace NorlaTix.Tests
 
         public StorageManagerTests(SqlServerStandIn sql)
         {
-            _connectionString = sql.ConnectionString("NorlaTixSistema");
+            _connectionString = sql.ConnectionString("System");
         }
 
         private void Configure(int bookId, string type, string connectionString, string container)
