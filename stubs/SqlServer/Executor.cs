@@ -364,7 +364,8 @@ sealed class Executor
             names[i] = r.GetName(i);
             if (schema == null) continue;
             var row = schema.Rows[i];
-            if (row["IsExpression"] is true && row["IsAliased"] is not true) names[i] = "";
+            // an expression without an alias has no name in SQL Server (SQLite names it by its text)
+            if (row["IsExpression"] is true && UnnamedExpression.IsMatch(names[i])) names[i] = "";
             if (row["BaseTableName"] is string table && table.Length > 0 && row["BaseColumnName"] is string col)
                 decl[i] = DeclaredType(tables, row["BaseCatalogName"] as string ?? "main", table, col);
         }
@@ -432,6 +433,7 @@ sealed class Executor
         return null;
     }
 
+    static readonly System.Text.RegularExpressions.Regex UnnamedExpression = new(@"[()'+*/<>=-]|^[\d.]+$");
     static readonly System.Text.RegularExpressions.Regex IsoDateTime = new(@"^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d\.\d{3}$");
 
     static TdsType Infer(List<object> values)

@@ -98,11 +98,20 @@ sealed class Session : IDisposable
   SELECT rowid AS id, name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS xtype,
          CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS type, 1 AS uid
   FROM main.sqlite_master WHERE name NOT LIKE 'sqlite_%' AND name <> '{ProcTable}' AND type IN ('table','view','trigger')
-  UNION ALL SELECT -rowid, name, 'P', 'P', 1 FROM main.{ProcTable};
+  UNION ALL SELECT -rowid, name, 'P', 'P', 1 FROM main.{ProcTable}
+  UNION ALL SELECT -1000000 - rowid, name, 'U', 'U', 1 FROM temp.sqlite_master WHERE type = 'table';
+CREATE TEMP VIEW sys_objects AS
+  SELECT id AS object_id, name, xtype AS type, CASE xtype WHEN 'U' THEN 'USER_TABLE' WHEN 'V' THEN 'VIEW' WHEN 'P' THEN 'SQL_STORED_PROCEDURE' ELSE '' END AS type_desc
+  FROM sysobjects;
+CREATE TEMP VIEW sys_tables AS SELECT object_id, name, type FROM sys_objects WHERE type = 'U';
+CREATE TEMP VIEW sys_views AS SELECT object_id, name, type FROM sys_objects WHERE type = 'V';
+CREATE TEMP VIEW sys_procedures AS SELECT object_id, name, type FROM sys_objects WHERE type = 'P';
 CREATE TEMP VIEW syscolumns AS
   SELECT m.rowid AS id, p.name AS name, p.cid + 1 AS colid, p.type AS typename,
          CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS length, CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS prec
   FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view');
+CREATE TEMP VIEW sys_columns AS
+  SELECT id AS object_id, name, colid AS column_id, length AS max_length FROM syscolumns;
 CREATE TEMP VIEW information_schema_tables AS
   SELECT '{Database}' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, CASE type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END AS TABLE_TYPE
   FROM main.sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite_%' AND name <> '{ProcTable}';
@@ -208,6 +217,15 @@ CREATE TEMP VIEW information_schema_views AS
     {
         if (TranCount > 0) { TranCount = 0; NonQuery("ROLLBACK"); }
         NoCount = FmtOnly = false;
+        // temporary tables end with the (pooled) connection's session
+        var temps = new List<string>();
+        using (var cmd = _conn.CreateCommand())
+        {
+            cmd.CommandText = "SELECT name FROM temp.sqlite_master WHERE type = 'table'";
+            using var r = cmd.ExecuteReader();
+            while (r.Read()) temps.Add(r.GetString(0));
+        }
+        foreach (var t in temps) NonQuery("DROP TABLE temp.\"" + t.Replace("\"", "\"\"") + "\"");
         DayOrder = "mdy";
         if (!loginDb.Equals(Database, StringComparison.OrdinalIgnoreCase)) Open(loginDb);
     }

@@ -15,6 +15,8 @@ sealed class SqliteRewriter
     static readonly HashSet<string> TableHints = new(StringComparer.OrdinalIgnoreCase)
     { "NOLOCK", "READUNCOMMITTED", "UPDLOCK", "ROWLOCK", "HOLDLOCK", "READPAST", "TABLOCK", "TABLOCKX", "XLOCK", "PAGLOCK", "READCOMMITTED", "SERIALIZABLE", "REPEATABLEREAD", "NOWAIT" };
 
+    static readonly HashSet<string> SysViews = new(StringComparer.OrdinalIgnoreCase) { "objects", "tables", "columns", "procedures", "views" };
+
     readonly Session _db;
     readonly Func<string, bool> _isTextVariable;
 
@@ -30,6 +32,7 @@ sealed class SqliteRewriter
         // T-SQL lets DELETE go without FROM and INSERT without INTO
         if (t.Count > 1 && t[0].Is("DELETE") && !t[1].Is("FROM")) t.Insert(1, new Tok(TK.Word, "FROM"));
         if (t.Count > 1 && t[0].Is("INSERT") && !t[1].Is("INTO")) t.Insert(1, new Tok(TK.Word, "INTO"));
+        if (t.Count > 2 && t[0].Is("SELECT")) t = SelectInto(t);
         if (t.Count > 2 && t[0].Is("CREATE") && t[1].Is("TABLE")) t = CreateTable(t);
         else if (t.Count > 3 && t[0].Is("ALTER") && t[1].Is("TABLE") && t.Any(x => x.Is("ADD"))) t = AlterAdd(t);
         t = Functions(t);
@@ -70,6 +73,8 @@ sealed class SqliteRewriter
         Tok db = null, obj; List<Tok> rest = new();
         if (p.Count == 2 && IsInfoSchema(p[0])) return new[] { new Tok(TK.Word, "information_schema_" + p[1].Text.ToLowerInvariant(), space) };
         if (p.Count == 3 && IsInfoSchema(p[1])) return new[] { new Tok(TK.Word, "information_schema_" + p[2].Text.ToLowerInvariant(), space) };
+        if (p.Count == 2 && p[0] != null && p[0].Text.Equals("sys", StringComparison.OrdinalIgnoreCase) && SysViews.Contains(p[1].Text))
+            return new[] { new Tok(TK.Word, "sys_" + p[1].Text.ToLowerInvariant(), space) };
         if (p.Count == 2 && IsSchema(p[0])) obj = p[1];
         else if (p.Count == 3 && IsSchema(p[1])) { db = p[0]; obj = p[2]; }
         else if (p.Count == 3 && IsSchema(p[0])) { obj = p[1]; rest.Add(p[2]); }
@@ -92,6 +97,34 @@ sealed class SqliteRewriter
             if (k > 0) yield return new Tok(TK.Op, ".", false);
             if (p[k] != null) yield return new Tok(p[k].K, p[k].Text, k == 0 && space);
         }
+    }
+
+    // ---- SELECT ... INTO t FROM ... becomes CREATE TABLE t AS SELECT ... FROM ... ----
+
+    static List<Tok> SelectInto(List<Tok> t)
+    {
+        int depth = 0;
+        for (int i = 1; i + 1 < t.Count; i++)
+        {
+            if (t[i].IsOp("(")) depth++;
+            else if (t[i].IsOp(")")) depth--;
+            else if (depth == 0 && t[i].Is("FROM")) return t;
+            else if (depth == 0 && t[i].Is("INTO"))
+            {
+                int end = i + 2;
+                while (end + 1 < t.Count && t[end].IsOp(".")) end += 2;
+                var name = t.GetRange(i + 1, end - i - 1);
+                var o = new List<Tok> { new(TK.Word, "CREATE") };
+                if (name[^1].Text.StartsWith('#')) o.Add(new Tok(TK.Word, "TEMP"));
+                o.Add(new Tok(TK.Word, "TABLE"));
+                o.AddRange(name);
+                o.Add(new Tok(TK.Word, "AS"));
+                o.AddRange(t.Take(i));
+                o.AddRange(t.Skip(end));
+                return o;
+            }
+        }
+        return t;
     }
 
     // ---- CREATE TABLE / ALTER TABLE ADD ----
