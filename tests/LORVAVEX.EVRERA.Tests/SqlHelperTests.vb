@@ -31,10 +31,20 @@ Public Class SqlHelperTests
     Public Sub SignInAcceptsTheRightPasswordOnly()
         Assert.True(CLS_USUARIO.ExistUsuario_("admin", "admin", Pass))
         Assert.False(CLS_USUARIO.ExistUsuario_("admin", "Admin", Pass))
+    End Sub
+
+    <Fact>
+    Public Sub LoginFormSignsTheUserIn()
         [GLOBAL].CONFIG = Server.Config()
-        Dim Usuario As CLS_USUARIO = CLS_USUARIO.GetUsuaurioByLogin_("admin")
-        Assert.Equal("Administrador", Usuario.Nombre)
-        Assert.Equal("admin", Usuario.Password)
+        Using Form As New LORVAVEX.EVRERA.Forms.Login()
+            Form.Show()
+            Form.Controls.Find("txtLogin", True)(0).Text = "admin"
+            Form.Controls.Find("txtPassword", True)(0).Text = "admin"
+            CType(Form.Controls.Find("btnAceptar", True)(0), System.Windows.Forms.Button).PerformClick()
+            Assert.True(Form.Usuario.Existe)
+            Assert.Equal("Administrador", Form.Usuario.Nombre)
+            Assert.Equal("admin", Form.Usuario.Password)
+        End Using
     End Sub
 
     <Fact>

@@ -22,7 +22,12 @@ Public Class SqlServerStandIn
         Port = CType(Listener.LocalEndpoint, IPEndPoint).Port
         Listener.Stop()
         Dim Dll As String = Path.Combine(Root, "stubs", "SqlServer", "bin", "Debug", "net10.0", "SqlServer.dll")
-        If Not File.Exists(Dll) Then Throw New FileNotFoundException("Build stubs/SqlServer first (the solution build does).", Dll)
+        If Not File.Exists(Dll) Then
+            ' The solution build makes it; a test run of this project alone builds it here.
+            Using Build As Process = Process.Start(New ProcessStartInfo("dotnet", "build """ & Path.Combine(Root, "stubs", "SqlServer", "SqlServer.csproj") & """") With {.UseShellExecute = False})
+                Build.WaitForExit()
+            End Using
+        End If
         Dim Start As New ProcessStartInfo("dotnet", String.Format("""{0}"" --port {1} --data ""{2}"" --init ""{3}"" --user {4} --password ""{5}""",
                                                                   Dll, Port, DataFolder, Path.Combine(Root, "database"), User, Password)) With {.UseShellExecute = False}
         Server = Process.Start(Start)
