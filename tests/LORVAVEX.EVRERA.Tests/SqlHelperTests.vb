@@ -49,8 +49,9 @@ Public Class SqlHelperTests
 
     <Fact>
     Public Sub QueriesReturnRowsCountsAndValues()
+        ' Pass's table read through the System database's connection, by its three-part name.
         Dim Users As DataTable = SqlHelper.ExecuteDatatable("SELECT TOP 1 ID, LOGIN, NIVEL, HORAINI FROM [Pass].[dbo].[dbTABPASS] WHERE LOGIN = @LOGIN",
-                                                          New Hashtable From {{"@LOGIN", "ADMIN"}}, Pass, 30)
+                                                          New Hashtable From {{"@LOGIN", "ADMIN"}}, SystemDb, 30)
         Assert.Equal(1, Users.Rows.Count)
         Assert.Equal(GetType(Integer), Users.Columns("NIVEL").DataType)
         Assert.Equal(GetType(DateTime), Users.Columns("HORAINI").DataType)
