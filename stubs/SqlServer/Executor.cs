@@ -219,6 +219,7 @@ sealed class Executor
         {
             case "NOCOUNT": _s.NoCount = on; break;
             case "FMTONLY": _s.FmtOnly = on; break;
+            case "NO_BROWSETABLE": _s.BrowseTable = on; break;
             case "DATEFORMAT":
                 if (t.Count > 2) SqlValues.DayOrder = _s.DayOrder = t[2].Text.ToLowerInvariant();
                 break;
@@ -358,6 +359,7 @@ sealed class Executor
         try { schema = r.GetSchemaTable(); } catch { }
         var decl = new string[n];
         var names = new string[n];
+        var bases = new (string Table, string Column, bool Key)[n];
         var tables = new Dictionary<string, Dictionary<string, string>>(StringComparer.OrdinalIgnoreCase);
         for (int i = 0; i < n; i++)
         {
@@ -367,7 +369,10 @@ sealed class Executor
             // an expression without an alias has no name in SQL Server (SQLite names it by its text)
             if (row["IsExpression"] is true && UnnamedExpression.IsMatch(names[i])) names[i] = "";
             if (row["BaseTableName"] is string table && table.Length > 0 && row["BaseColumnName"] is string col)
+            {
                 decl[i] = DeclaredType(tables, row["BaseCatalogName"] as string ?? "main", table, col);
+                bases[i] = (table, col, row["IsKey"] is true);
+            }
         }
         data = new List<object[]>();
         if (!_s.FmtOnly)
@@ -381,7 +386,11 @@ sealed class Executor
         for (int i = 0; i < n; i++)
         {
             int k = i;
-            cols.Add(new ColumnInfo { Name = names[i], Type = PickType(decl[i], data.Select(v => v[k]).ToList()) });
+            cols.Add(new ColumnInfo
+            {
+                Name = names[i], Type = PickType(decl[i], data.Select(v => v[k]).ToList()),
+                BaseTable = bases[i].Table, BaseColumn = bases[i].Column, IsKey = bases[i].Key,
+            });
         }
         return cols;
     }

@@ -26,6 +26,8 @@ sealed class ColumnInfo
 {
     public string Name;
     public TdsType Type;
+    public string BaseTable, BaseColumn;   // browse-mode information (SET NO_BROWSETABLE ON)
+    public bool IsKey;
 }
 
 /// <summary>Where statement results go: the TDS tokens of the reply.</summary>
@@ -47,7 +49,7 @@ sealed class Session : IDisposable
     readonly HashSet<string> _attached = new(StringComparer.OrdinalIgnoreCase);
     public string Database { get; private set; }
     public int TranCount;
-    public bool NoCount, FmtOnly;
+    public bool NoCount, FmtOnly, BrowseTable;
     public string DayOrder = "mdy";
     public TSqlError LastError;
 
@@ -216,7 +218,7 @@ CREATE TEMP VIEW information_schema_views AS
     public void Reset(string loginDb, ISink sink)
     {
         if (TranCount > 0) { TranCount = 0; NonQuery("ROLLBACK"); }
-        NoCount = FmtOnly = false;
+        NoCount = FmtOnly = BrowseTable = false;
         // temporary tables end with the (pooled) connection's session
         var temps = new List<string>();
         using (var cmd = _conn.CreateCommand())

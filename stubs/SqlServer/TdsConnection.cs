@@ -266,12 +266,33 @@ sealed class TdsConnection : ISink
             c.Type.Write(_w);
             _w.BVarChar(c.Name);
         }
+        if (_session.BrowseTable) BrowseInfo(cols);
         foreach (var row in rows)
         {
             _w.Byte(0xD1);
             for (int i = 0; i < cols.Count; i++) cols[i].Type.WriteValue(_w, row[i]);
         }
         Done(0xC1, rows.Count, true);
+    }
+
+    /// <summary>TABNAME and COLINFO: the base table and key of each column, which SqlCommandBuilder needs.</summary>
+    void BrowseInfo(List<ColumnInfo> cols)
+    {
+        var tables = cols.Where(c => c.BaseTable != null).Select(c => c.BaseTable).Distinct(StringComparer.OrdinalIgnoreCase).ToList();
+        var t = new TdsWriter();
+        foreach (var name in tables) { t.Byte(1); t.UsVarChar(name); }
+        Token(0xA4, t.ToArray());
+        var info = new TdsWriter();
+        for (int i = 0; i < cols.Count; i++)
+        {
+            var c = cols[i];
+            int table = c.BaseTable == null ? 0 : tables.FindIndex(x => x.Equals(c.BaseTable, StringComparison.OrdinalIgnoreCase)) + 1;
+            bool renamed = c.BaseColumn != null && c.BaseColumn != c.Name;
+            byte status = (byte)((table == 0 ? 0x04 : 0) | (c.IsKey ? 0x08 : 0) | (renamed ? 0x20 : 0));
+            info.Byte((byte)(i + 1)); info.Byte((byte)table); info.Byte(status);
+            if (renamed) info.BVarChar(c.BaseColumn);
+        }
+        Token(0xA5, info.ToArray());
     }
 
     public void Done(ushort curCmd, long count, bool hasCount) =>
