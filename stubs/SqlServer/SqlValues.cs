@@ -227,16 +227,16 @@ static class SqlValues
         c.CreateFunction("datalength", (object v) => v is byte[] b ? b.Length : Text1(v, s => (object)(long)(s.Length * 2)));
         c.CreateFunction("tsql_left", (object v, object n) => Text1(v, s => s[..Math.Min(s.Length, System.Convert.ToInt32(n, Inv))]));
         c.CreateFunction("tsql_right", (object v, object n) => Text1(v, s => s[Math.Max(0, s.Length - System.Convert.ToInt32(n, Inv))..]));
-        c.CreateFunction("charindex", (object f, object v) => v == null || f == null ? DBNull.Value : (object)(long)(ToText(v).IndexOf(ToText(f), StringComparison.OrdinalIgnoreCase) + 1));
-        c.CreateFunction("charindex", (object f, object v, object st) => v == null || f == null ? DBNull.Value
+        c.CreateFunction("charindex", (object f, object v) => v is null or DBNull || f is null or DBNull ? DBNull.Value : (object)(long)(ToText(v).IndexOf(ToText(f), StringComparison.OrdinalIgnoreCase) + 1));
+        c.CreateFunction("charindex", (object f, object v, object st) => v is null or DBNull || f is null or DBNull ? DBNull.Value
             : (object)(long)(ToText(v).IndexOf(ToText(f), Math.Max(0, System.Convert.ToInt32(st, Inv) - 1), StringComparison.OrdinalIgnoreCase) + 1));
         c.CreateFunction("replicate", (object v, object n) => Text1(v, s => string.Concat(Enumerable.Repeat(s, Math.Max(0, System.Convert.ToInt32(n, Inv))))));
         c.CreateFunction("space", (object n) => new string(' ', System.Convert.ToInt32(n, Inv)));
         c.CreateFunction("newid", () => Guid.NewGuid().ToString().ToUpperInvariant(), false);
         c.CreateFunction("isnumeric", (object v) => v is long or double ? 1L : double.TryParse(ToText(v), NumberStyles.Float, Inv, out _) ? 1L : 0L);
         c.CreateFunction("isdate", (object v) => TryParseDate(ToText(v), out _) ? 1L : 0L);
-        c.CreateFunction("ceiling", (object v) => v == null ? DBNull.Value : (object)Math.Ceiling(System.Convert.ToDouble(v, Inv)));
-        c.CreateFunction("floor", (object v) => v == null ? DBNull.Value : (object)Math.Floor(System.Convert.ToDouble(v, Inv)));
+        c.CreateFunction("ceiling", (object v) => v is null or DBNull ? DBNull.Value : (object)Math.Ceiling(System.Convert.ToDouble(v, Inv)));
+        c.CreateFunction("floor", (object v) => v is null or DBNull ? DBNull.Value : (object)Math.Floor(System.Convert.ToDouble(v, Inv)));
         c.CreateFunction("tsql_convert", (string t, object v) => Convert(t, v));
         c.CreateFunction("tsql_convert", (string t, object v, object style) => Convert(t, v, style == null ? null : System.Convert.ToInt64(style, Inv)));
         c.CreateFunction("tsql_objname", (object v) => Text1(v, s => s.Split('.')[^1].Trim('[', ']', '"')));
