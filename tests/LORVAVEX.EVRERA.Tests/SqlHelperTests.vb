@@ -31,16 +31,27 @@ Public Class SqlHelperTests
     Public Sub SignInAcceptsTheRightPasswordOnly()
         Assert.True(CLS_USUARIO.ExistUsuario_("admin", "admin", Pass))
         Assert.False(CLS_USUARIO.ExistUsuario_("admin", "Admin", Pass))
+    End Sub
+
+    <Fact>
+    Public Sub LoginFormSignsTheUserIn()
         [GLOBAL].CONFIG = Server.Config()
-        Dim Usuario As CLS_USUARIO = CLS_USUARIO.GetUsuaurioByLogin_("admin")
-        Assert.Equal("Administrador", Usuario.Nombre)
-        Assert.Equal("admin", Usuario.Password)
+        Using Form As New LORVAVEX.EVRERA.Forms.Login()
+            Form.Show()
+            Form.Controls.Find("txtLogin", True)(0).Text = "admin"
+            Form.Controls.Find("txtPassword", True)(0).Text = "admin"
+            CType(Form.Controls.Find("btnAceptar", True)(0), System.Windows.Forms.Button).PerformClick()
+            Assert.True(Form.Usuario.Existe)
+            Assert.Equal("Administrador", Form.Usuario.Nombre)
+            Assert.Equal("admin", Form.Usuario.Password)
+        End Using
     End Sub
 
     <Fact>
     Public Sub QueriesReturnRowsCountsAndValues()
+        ' Pass's table read through the System database's connection, by its three-part name.
         Dim Users As DataTable = SqlHelper.ExecuteDatatable("SELECT TOP 1 ID, LOGIN, NIVEL, HORAINI FROM [Pass].[dbo].[dbTABPASS] WHERE LOGIN = @LOGIN",
-                                                          New Hashtable From {{"@LOGIN", "ADMIN"}}, Pass, 30)
+                                                          New Hashtable From {{"@LOGIN", "ADMIN"}}, SystemDb, 30)
         Assert.Equal(1, Users.Rows.Count)
         Assert.Equal(GetType(Integer), Users.Columns("NIVEL").DataType)
         Assert.Equal(GetType(DateTime), Users.Columns("HORAINI").DataType)
