@@ -1,0 +1,15 @@
+namespace Cryptography.Enums
+{
+    public enum CertificateInfoState
+    {
+        Successful,
+        FileNotFound,
+        InvalidFile,
+        InvalidPrivateKeyFile,
+        InvalidSatPath,
+        CantGetSerialFromFile,
+        CantExtractPrivateKey,
+        InvalidPrivateKeyPassword,
+        CantReadFileContent
+    }
+}
