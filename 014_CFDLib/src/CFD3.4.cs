@@ -49,11 +49,11 @@ namespace CFDLib
             {
                 if (SendToMinetra)
                 {
-                    if (this.ak == null)
+                    if (this.facturakService == null)
                     {
-                        this.ak = new CFDLib.DalvatixCFDIService.Service();
+                        this.facturakService = new CFDLib.FacturakCFDIService.Service();
                     }
-                    CFDLib.DalvatixCFDIService.Service service1 = this.ak;
+                    CFDLib.FacturakCFDIService.Service service1 = this.facturakService;
                     String rFC = Comprobante.Emisor.RFC;
                     String serie = Comprobante.Serie;
                     num = Comprobante.Folio;
@@ -77,11 +77,11 @@ namespace CFDLib
             {
                 if (SendToMinetra)
                 {
-                    if (this.ak == null)
+                    if (this.facturakService == null)
                     {
-                        this.ak = new CFDLib.DalvatixCFDIService.Service();
+                        this.facturakService = new CFDLib.FacturakCFDIService.Service();
                     }
-                    empty = this.ak.PuedeTimbrar(Comprobante.Emisor.RFCEmisor, Comprobante.Retenciones.Serie, Comprobante.Retenciones.FolioInt);
+                    empty = this.facturakService.PuedeTimbrar(Comprobante.Emisor.RFCEmisor, Comprobante.Retenciones.Serie, Comprobante.Retenciones.FolioInt);
                 }
             }
             catch
@@ -96,15 +96,15 @@ namespace CFDLib
 
         public Boolean RegistraCFDI(ComprobanteEntity Comprobante, CfdEntity CFD, Int32 IdLicencia, Int32 IdProyecto, String PAC)
         {
-            CFDLib.DalvatixCFDIService.CLS_CFDIInfo cLSCFDIInfo = null;
+            CFDLib.FacturakCFDIService.CLS_CFDIInfo cLSCFDIInfo = null;
             Boolean flag = false;
             try
             {
-                if (this.ak == null)
+                if (this.facturakService == null)
                 {
-                    this.ak = new CFDLib.DalvatixCFDIService.Service();
+                    this.facturakService = new CFDLib.FacturakCFDIService.Service();
                 }
-                cLSCFDIInfo = new CFDLib.DalvatixCFDIService.CLS_CFDIInfo();
+                cLSCFDIInfo = new CFDLib.FacturakCFDIService.CLS_CFDIInfo();
                 cLSCFDIInfo.CFDXML = CFD.CFDXML;
                 cLSCFDIInfo.EmisorRazonSocial = Comprobante.Emisor.Nombre;
                 cLSCFDIInfo.EmisorRfc = Comprobante.Emisor.RFC;
@@ -122,7 +122,7 @@ namespace CFDLib
                 cLSCFDIInfo.TipoComprobante = Comprobante.TipoDeComprobante.ToString();
                 cLSCFDIInfo.Total = Convert.ToDecimal(Comprobante.Total);
                 cLSCFDIInfo.UUID = CFD.TimbreFiscalDigital.UUID;
-                flag = this.ak.RegisterCFDI(cLSCFDIInfo);
+                flag = this.facturakService.RegisterCFDI(cLSCFDIInfo);
             }
             catch (Exception)
             {
@@ -132,15 +132,15 @@ namespace CFDLib
 
         public Boolean RegistraCFDI(RetencionesEntity Comprobante, CfdEntity CFD, Int32 IdLicencia, Int32 IdProyecto, String PAC)
         {
-            CFDLib.DalvatixCFDIService.CLS_CFDIInfo cLSCFDIInfo = null;
+            CFDLib.FacturakCFDIService.CLS_CFDIInfo cLSCFDIInfo = null;
             Boolean flag = false;
             try
             {
-                if (this.ak == null)
+                if (this.facturakService == null)
                 {
-                    this.ak = new CFDLib.DalvatixCFDIService.Service();
+                    this.facturakService = new CFDLib.FacturakCFDIService.Service();
                 }
-                cLSCFDIInfo = new CFDLib.DalvatixCFDIService.CLS_CFDIInfo();
+                cLSCFDIInfo = new CFDLib.FacturakCFDIService.CLS_CFDIInfo();
                 cLSCFDIInfo.CFDXML = CFD.CFDXML;
                 cLSCFDIInfo.EmisorRazonSocial = Comprobante.Emisor.NomDenRazSocE;
                 cLSCFDIInfo.EmisorRfc = Comprobante.Emisor.RFCEmisor;
@@ -153,7 +153,7 @@ namespace CFDLib
                 cLSCFDIInfo.Serie = CFD.Serie;
                 cLSCFDIInfo.Total = Comprobante.Totales.MontoTotOperacion;
                 cLSCFDIInfo.UUID = CFD.TimbreFiscalDigital.UUID;
-                flag = this.ak.RegisterCFDI(cLSCFDIInfo);
+                flag = this.facturakService.RegisterCFDI(cLSCFDIInfo);
             }
             catch (Exception)
             {

@@ -326,7 +326,7 @@ namespace CFDLib
                 // The same random number is used both for the token and for the stamp request, so
                 // the two calls must share it.
                 long _UID = new Random().Next();
-                string token = CreateToken(Comprobante.Emisor.RFC, _UID, Configuration.IdIntegrator, string.Empty, EnProduccion);
+                string token = CFD33.CreateToken(Comprobante.Emisor.RFC, _UID, Configuration.IdIntegrator, string.Empty, EnProduccion);
                 FacturaHandler FacturaHandler = new FacturaHandler();
 
                 if (!EnProduccion)
@@ -338,7 +338,7 @@ namespace CFDLib
                 }
                 cfd.CFDXML = cfd.CFDXML.Replace("<Comprobante", "<cfdi:Comprobante").Trim();
 
-                cfd.CFDXML = CreateTimbre(Comprobante.Emisor.RFC, cfd.CFDXML, _UID, Configuration.IdIntegrator, token, EnProduccion);
+                cfd.CFDXML = CFD33.CreateTimbre(Comprobante.Emisor.RFC, cfd.CFDXML, _UID, Configuration.IdIntegrator, token, EnProduccion);
 
                 cfd.TimbreFiscalDigital = FacturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
 

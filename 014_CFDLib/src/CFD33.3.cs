@@ -292,7 +292,7 @@ namespace CFDLib
 										}
 										// Quantities below 0.000001 are treated as missing, so
 										// zero and negative part quantities are both reported.
-										flag = (parte.Cantidad < 0.000001m);
+										flag = (parte.Cantidad < 0.000001);
 										if (flag)
 										{
 											list.Add(h.a(1650495166));

@@ -398,7 +398,7 @@ namespace CFDLib
 				// Random.Next returns a non-negative int, so the transaction ID always lies
 				// between 0 and int.MaxValue - 1.
 				long transactionID = new Random().Next();
-				string token = this.CreateToken(Comprobante.Emisor.Rfc, transactionID, Configuration.IdIntegrator, string.Empty, EnProduccion);
+				string token = CreateToken(Comprobante.Emisor.Rfc, transactionID, Configuration.IdIntegrator, string.Empty, EnProduccion);
 				FacturaHandler facturaHandler = new FacturaHandler();
 				if (EnProduccion)
 				{
@@ -408,7 +408,7 @@ namespace CFDLib
 					}
 				}
 				cfd.CFDXML = cfd.CFDXML.Replace("xsi:schemaLocation=\"", "xsi:schemaLocation=\"http://schemas.edicomgroup.com/cfdi http://cfd.edicomgroup.com/cfdi_v32.xsd http://www.sat.gob.mx/cfd/3 ").Trim();
-				cfd.CFDXML = this.CreateTimbre(Comprobante.Emisor.Rfc, cfd.CFDXML, transactionID, Configuration.IdIntegrator, token, EnProduccion);
+				cfd.CFDXML = CreateTimbre(Comprobante.Emisor.Rfc, cfd.CFDXML, transactionID, Configuration.IdIntegrator, token, EnProduccion);
 				cfd.TimbreFiscalDigital = facturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
 				if (EnProduccion)
 				{
@@ -457,7 +457,7 @@ namespace CFDLib
 				if (EnProduccion)
 				{
 					string endpointConfigurationName = "BasicHttpEndpointTimbrado";
-					string llave = this.EncodeTo64("M7XcOTPI/sKWv9uY608z6XNc23QiTpFrU0VKRxJ1ZBvbK/JYqU/UqozvZ9n14CrA/LSu3wlOlM81PQ9H7vX0IR4GtaiQ+dQTFyN730RvSUrMXem4XY0iocrURV0nmngn");
+					string llave = EncodeTo64("M7XcOTPI/sKWv9uY608z6XNc23QiTpFrU0VKRxJ1ZBvbK/JYqU/UqozvZ9n14CrA/LSu3wlOlM81PQ9H7vX0IR4GtaiQ+dQTFyN730RvSUrMXem4XY0iocrURV0nmngn");
 					CFDLib.Ecodex.Real.Timbrado.TimbradoClient timbradoClient = new CFDLib.Ecodex.Real.Timbrado.TimbradoClient(endpointConfigurationName);
 					try
 					{
@@ -478,7 +478,7 @@ namespace CFDLib
 					string endpointPrueba = "BasicHttpEndpointTimbrado";
 					// In test mode the key is built from the issuer RFC instead of the fixed
 					// production value.
-					string llave = this.EncodeTo64(Comprobante.Emisor.Rfc);
+					string llave = EncodeTo64(Comprobante.Emisor.Rfc);
 					CFDLib.Ecodex.Test.Timbrado.TimbradoClient clientePrueba = new CFDLib.Ecodex.Test.Timbrado.TimbradoClient(endpointPrueba);
 					try
 					{

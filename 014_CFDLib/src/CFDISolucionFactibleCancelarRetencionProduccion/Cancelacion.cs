@@ -5,6 +5,7 @@ namespace CFDLib.CFDISolucionFactibleCancelarRetencionProduccion {
     using global::System.Web.Services;
     using global::System.Web.Services.Protocols;
     using global::System.Xml.Serialization;
+    using global::CFDLib.CFDISolucionFactibleCancelarRetencionTest;
     
     
     /// <remarks/>

@@ -82,5 +82,7 @@ namespace CFDLib.Entities
             get { return this._complementoConcepto; }
             set { this._complementoConcepto = value; }
         }
+        /// <summary>The customs record of an item sold on behalf of a third party.</summary>
+        public InformacionAduaneraEntity RegistroAduana { get; set; }
     }
 }

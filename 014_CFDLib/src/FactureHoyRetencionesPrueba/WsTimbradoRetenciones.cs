@@ -1,0 +1,39 @@
+using System.Web.Services;
+using System.Web.Services.Description;
+using System.Web.Services.Protocols;
+using System.Xml.Serialization;
+
+namespace CFDLib.FactureHoyRetencionesPrueba
+{
+    /// <summary>The FactureHoy answer: the error flag, its message and the stamped XML.</summary>
+    [XmlType(Namespace = "http://cfdi.ws2.facturehoy.certus.com/")]
+    public class wsResponseBO
+    {
+        [XmlElement(Form = System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public bool isError { get; set; }
+
+        [XmlElement(Form = System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public string message { get; set; }
+
+        [XmlElement(Form = System.Xml.Schema.XmlSchemaForm.Unqualified, DataType = "base64Binary")]
+        public byte[] XML { get; set; }
+    }
+
+    [WebServiceBinding(Name = "WsTimbradoRetencionesPortBinding", Namespace = "http://cfdi.ws2.facturehoy.certus.com/")]
+    public class WsTimbradoRetenciones : SoapHttpClientProtocol
+    {
+        private const string Ns = "http://cfdi.ws2.facturehoy.certus.com/";
+
+        public WsTimbradoRetenciones()
+        {
+            this.Url = global::CFDLib.Properties.Settings.Default.CFDLib_FactureHoyRetencionesPrueba_WsTimbradoRetenciones;
+        }
+
+        [SoapDocumentMethod("", RequestNamespace = Ns, ResponseNamespace = Ns, Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+        [return: XmlElement("return", Form = System.Xml.Schema.XmlSchemaForm.Unqualified)]
+        public wsResponseBO EmitirTimbrarRetenciones([XmlElement(Form = System.Xml.Schema.XmlSchemaForm.Unqualified)] string usuario, [XmlElement(Form = System.Xml.Schema.XmlSchemaForm.Unqualified)] string contrasena, [XmlElement(Form = System.Xml.Schema.XmlSchemaForm.Unqualified)] int idServicio, [XmlElement(Form = System.Xml.Schema.XmlSchemaForm.Unqualified, DataType = "base64Binary")] byte[] xml)
+        {
+            return (wsResponseBO)this.Invoke("EmitirTimbrarRetenciones", new object[] { usuario, contrasena, idServicio, xml })[0];
+        }
+    }
+}
