@@ -4,6 +4,7 @@ using System.Security.Cryptography;
 using System.Security.Cryptography.X509Certificates;
 using Cryptography.Entities;
 using Cryptography.Enums;
+using Org.BouncyCastle.Asn1;
 using Org.BouncyCastle.Asn1.Pkcs;
 using Org.BouncyCastle.Crypto.Parameters;
 using Org.BouncyCastle.Pkcs;
@@ -59,7 +60,7 @@ namespace Cryptography.Components
                 EncryptedPrivateKeyInfo encryptedPrivateKeyInfo;
                 try
                 {
-                    encryptedPrivateKeyInfo = EncryptedPrivateKeyInfo.GetInstance(keyData);
+                    encryptedPrivateKeyInfo = EncryptedPrivateKeyInfo.GetInstance(Asn1Object.FromByteArray(keyData));
                 }
                 catch (Exception)
                 {
