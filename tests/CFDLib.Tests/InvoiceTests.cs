@@ -220,5 +220,22 @@ namespace CFDLib.Tests
 
             Assert.True(string.IsNullOrEmpty(handler.GetTimbreFiscalDigital("301 - XML mal formado").UUID));
         }
+
+        [Fact]
+        public void ImportedSealIsCheckedAgainstTheCertificate()
+        {
+            TestCertificate csd = new TestCertificate(2048, Number, DateTime.Now.AddYears(1));
+            CertificateInfo info;
+            string keyFile = csd.Import(out info);
+            string certificateFile = Path.Combine(csd.Folder, "certificado.txt");
+            File.WriteAllText(certificateFile, Environment.NewLine + info.Data);
+            string chain = "||3.3|A|15|2018-03-01T12:00:00|AAA010101AAA||";
+            string seal = new Cryptography.Components.FirebirdCryptography { PrivateKeySize = 2048 }.EncryptDataSHA256(chain, keyFile);
+            FacturaHandler handler = new FacturaHandler();
+
+            Assert.True(handler.ValidateCertificate(certificateFile));
+            Assert.Equal("SHA256", handler.ValidateData(certificateFile, chain, seal));
+            Assert.Equal(string.Empty, handler.ValidateData(certificateFile, chain.Replace("15", "16"), seal));
+        }
     }
 }
