@@ -13,14 +13,9 @@ namespace Cryptography.Components.Tests
 {
     public class FirebirdCryptographyTests
     {
-        // The key file is written to a fixed temporary name; each test keeps its own copy.
         private static string Import(TestCertificate csd, out CertificateInfo info)
         {
-            info = new FirebirdCryptography().ExtractAndEncryptPrivateKeyEx(csd.KeyFile, TestCertificate.Password, csd.CertificateFile, null);
-            Assert.Equal(CertificateInfoState.Successful, info.State);
-            string keyFile = Path.Combine(csd.Folder, "csd.fkey");
-            File.Copy(info.ResultKeyFile, keyFile, true);
-            return keyFile;
+            return csd.Import(out info);
         }
 
         private static bool Verifies(TestCertificate csd, string data, string seal, HashAlgorithm hash)

@@ -56,6 +56,44 @@ namespace Cryptography.Components.Tests
             File.WriteAllBytes(this.KeyFile, PrivateKeyFactory.EncryptKey("PBEWithSHAAnd3-KeyTripleDES-CBC", Password.ToCharArray(), salt, 2048, pair.Private));
         }
 
+        /// <summary>
+        /// Imports the key as the program does (FirebirdCryptography.ExtractAndEncryptPrivateKeyEx)
+        /// and keeps a copy of the encrypted key file in the folder.
+        /// </summary>
+        public string Import(out Cryptography.Entities.CertificateInfo info)
+        {
+            string keyFile = Path.Combine(this.Folder, "csd.fkey");
+            // The import writes to one temporary file name; another test run may overwrite it
+            // before the copy, so the copy is checked against this certificate.
+            for (int attempt = 0; ; attempt++)
+            {
+                info = new Cryptography.Components.FirebirdCryptography().ExtractAndEncryptPrivateKeyEx(this.KeyFile, Password, this.CertificateFile, null);
+                if (info.State != Cryptography.Enums.CertificateInfoState.Successful)
+                {
+                    throw new InvalidOperationException(info.State.ToString());
+                }
+                File.Copy(info.ResultKeyFile, keyFile, true);
+                if (this.Signs(keyFile, info.PrivateKeyLength) || attempt == 3)
+                {
+                    return keyFile;
+                }
+            }
+        }
+
+        private bool Signs(string keyFile, int keyLength)
+        {
+            try
+            {
+                string seal = new Cryptography.Components.FirebirdCryptography { PrivateKeySize = keyLength }.EncryptDataSHA256("x", keyFile);
+                System.Security.Cryptography.RSACryptoServiceProvider publicKey = (System.Security.Cryptography.RSACryptoServiceProvider)this.Load().PublicKey.Key;
+                return publicKey.VerifyData(Encoding.UTF8.GetBytes("x"), new System.Security.Cryptography.SHA256CryptoServiceProvider(), Convert.FromBase64String(seal));
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
         /// <summary>The certificate as .NET reads it, for checking seals with its public key.</summary>
         public System.Security.Cryptography.X509Certificates.X509Certificate2 Load()
         {
