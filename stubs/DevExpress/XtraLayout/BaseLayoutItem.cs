@@ -47,6 +47,7 @@ namespace DevExpress.XtraLayout
         public bool TextVisible { get { return textVisible; } set { textVisible = value; Relayout(); } }
         public int TextToControlDistance { get; set; } = 5;
         public TextAlignModeItem TextAlignMode { get; set; }
+        public Locations TextLocation { get; set; }
         public LayoutVisibility Visibility { get { return visibility; } set { visibility = value; Relayout(); } }
 
         /// <summary>Whether the item is shown (its visibility and its groups').</summary>

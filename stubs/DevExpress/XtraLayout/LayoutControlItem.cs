@@ -41,9 +41,18 @@ namespace DevExpress.XtraLayout
                 {
                     caption.Text = Text;
                     AppearanceItemCaption.ApplyTo(caption);
-                    int w = TextSize.Width > 0 ? TextSize.Width : TextRenderer.MeasureText(Text, caption.Font).Width;
-                    caption.Bounds = new Rectangle(inner.X, inner.Y, w, Math.Min(inner.Height, Math.Max(20, caption.Font.Height + 4)));
-                    inner = new Rectangle(inner.X + w + TextToControlDistance, inner.Y, Math.Max(0, inner.Width - w - TextToControlDistance), inner.Height);
+                    if (TextLocation == DevExpress.Utils.Locations.Top)
+                    {
+                        int th = TextSize.Height > 0 ? TextSize.Height : caption.Font.Height + 2;
+                        caption.Bounds = new Rectangle(inner.X, inner.Y, inner.Width, th);
+                        inner = new Rectangle(inner.X, inner.Y + th + TextToControlDistance, inner.Width, Math.Max(0, inner.Height - th - TextToControlDistance));
+                    }
+                    else
+                    {
+                        int w = TextSize.Width > 0 ? TextSize.Width : TextRenderer.MeasureText(Text, caption.Font).Width;
+                        caption.Bounds = new Rectangle(inner.X, inner.Y, w, Math.Min(inner.Height, Math.Max(20, caption.Font.Height + 4)));
+                        inner = new Rectangle(inner.X + w + TextToControlDistance, inner.Y, Math.Max(0, inner.Width - w - TextToControlDistance), inner.Height);
+                    }
                 }
             }
             if (control == null) return;

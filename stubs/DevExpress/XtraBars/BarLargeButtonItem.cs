@@ -1,0 +1,7 @@
+// Stand-in for DevExpress DevExpress.XtraBars.BarLargeButtonItem, written from this project's callers.
+namespace DevExpress.XtraBars
+{
+    public class BarLargeButtonItem : BarButtonItem
+    {
+    }
+}

@@ -1,0 +1,21 @@
+// Stand-in for DevExpress DevExpress.XtraBars.LinkPersistInfo, written from this project's callers.
+namespace DevExpress.XtraBars
+{
+    /// <summary>How a designer lists an item in a bar or submenu (the item, a group start, a caption of its own).</summary>
+    public class LinkPersistInfo
+    {
+        public LinkPersistInfo() { }
+        public LinkPersistInfo(BarItem item) { Item = item; }
+        public LinkPersistInfo(BarItem item, bool beginGroup) { Item = item; BeginGroup = beginGroup; }
+        public LinkPersistInfo(BarLinkUserDefines userDefine, BarItem item, string caption)
+        {
+            UserDefine = userDefine; Item = item; UserCaption = caption;
+        }
+
+        public BarItem Item { get; set; }
+        public bool BeginGroup { get; set; }
+        public BarLinkUserDefines UserDefine { get; set; }
+        public string UserCaption { get; set; }
+        public BarItemPaintStyle UserPaintStyle { get; set; }
+    }
+}

@@ -1,0 +1,130 @@
+// Stand-in for DevExpress DevExpress.XtraBars.Ribbon.RibbonControl, written from this project's callers.
+using System;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace DevExpress.XtraBars.Ribbon
+{
+    /// <summary>A ribbon: a tab per page, each showing its groups' items as ToolStrip buttons, with the quick
+    /// access toolbar and the application menu above. Clicking a button raises the item's ItemClick and this
+    /// ribbon's ItemClick.</summary>
+    public class RibbonControl : Control, ISupportInitialize
+    {
+        readonly BarItems items;
+        readonly RibbonPageCollection pages;
+        readonly RibbonPageCategoryCollection pageCategories;
+        readonly RibbonQuickAccessToolbar toolbar;
+        readonly TabControl tabs = new TabControl { Dock = DockStyle.Fill };
+        readonly ToolStrip top = new ToolStrip { Dock = DockStyle.Top, GripStyle = ToolStripGripStyle.Hidden, RenderMode = ToolStripRenderMode.System };
+        int initializing;
+        bool building;
+
+        public RibbonControl()
+        {
+            items = new BarItems(this);
+            pages = new RibbonPageCollection(this);
+            pageCategories = new RibbonPageCategoryCollection(this);
+            toolbar = new RibbonQuickAccessToolbar(this);
+            ExpandCollapseItem = new BarButtonItem();
+            SearchEditItem = new BarEditItem();
+            Controls.Add(tabs);
+            Controls.Add(top);
+            Dock = DockStyle.Top;
+            Height = 120;
+            tabs.SelectedIndexChanged += (s, e) => { if (!building) SelectedPageChanged?.Invoke(this, EventArgs.Empty); };
+        }
+
+        public BarItems Items { get { return items; } }
+        public RibbonPageCollection Pages { get { return pages; } }
+        public RibbonPageCategoryCollection PageCategories { get { return pageCategories; } }
+        public RibbonQuickAccessToolbar Toolbar { get { return toolbar; } }
+        public BarButtonItem ExpandCollapseItem { get; private set; }
+        public BarEditItem SearchEditItem { get; private set; }
+        public BarItemImageOptions ApplicationButtonImageOptions { get; } = new BarItemImageOptions();
+        public object ApplicationButtonDropDownControl { get; set; }
+        public int MaxItemId { get; set; }
+        public object Images { get; set; }
+        public object LargeImages { get; set; }
+        public RibbonStatusBar StatusBar { get; set; }
+        public int MergeOrder { get; set; }
+        public Image ApplicationIcon { get; set; }
+
+        public event ItemClickEventHandler ItemClick;
+        public event EventHandler SelectedPageChanged;
+
+        internal void RaiseItemClick(ItemClickEventArgs e) { ItemClick?.Invoke(this, e); }
+
+        /// <summary>The pages in the order they show: the ribbon's own, then those of visible categories.</summary>
+        System.Collections.Generic.List<RibbonPage> ShownPages()
+        {
+            var list = new System.Collections.Generic.List<RibbonPage>();
+            foreach (var p in pages) if (p.Visible) list.Add(p);
+            foreach (var c in pageCategories) if (c.Visible) foreach (var p in c.Pages) if (p.Visible) list.Add(p);
+            return list;
+        }
+
+        public RibbonPage SelectedPage
+        {
+            get { return tabs.SelectedTab == null ? null : tabs.SelectedTab.Tag as RibbonPage; }
+            set
+            {
+                foreach (TabPage t in tabs.TabPages) if (t.Tag == value) { tabs.SelectedTab = t; return; }
+            }
+        }
+
+        /// <summary>Shows the pages, groups and quick access items again.</summary>
+        internal void Build()
+        {
+            if (initializing > 0 || building) return;
+            building = true;
+            try
+            {
+                RibbonPage selected = SelectedPage;
+                SuspendLayout();
+                top.Items.Clear();
+                var menu = ApplicationButtonDropDownControl as PopupMenu;
+                if (menu != null)
+                {
+                    var app = new ToolStripDropDownButton { Text = "☰", Image = ApplicationButtonImageOptions.Image, ShowDropDownArrow = false };
+                    BarRenderer.Fill(app.DropDownItems, menu.ItemLinks, Images, LargeImages, true, false);
+                    top.Items.Add(app);
+                }
+                BarRenderer.Fill(top.Items, toolbar.ItemLinks, Images, LargeImages, false, false);
+                top.Visible = top.Items.Count > 0;
+                foreach (TabPage old in tabs.TabPages) foreach (Control c in old.Controls) c.Dispose();
+                tabs.TabPages.Clear();
+                foreach (var page in ShownPages())
+                {
+                    var tab = new TabPage(page.Text) { Tag = page };
+                    var strip = new ToolStrip { Dock = DockStyle.Fill, GripStyle = ToolStripGripStyle.Hidden, ImageScalingSize = new Size(32, 32), AutoSize = false, RenderMode = ToolStripRenderMode.System };
+                    foreach (var group in page.Groups)
+                    {
+                        if (!group.Visible) continue;
+                        if (strip.Items.Count > 0) strip.Items.Add(new ToolStripSeparator());
+                        BarRenderer.Fill(strip.Items, group.ItemLinks, Images, LargeImages, false, true);
+                    }
+                    tab.Controls.Add(strip);
+                    tabs.TabPages.Add(tab);
+                }
+                if (selected != null) SelectedPage = selected;
+                ResumeLayout();
+            }
+            finally { building = false; }
+        }
+
+        protected override void OnHandleCreated(EventArgs e)
+        {
+            base.OnHandleCreated(e);
+            Build();
+        }
+
+        public void BeginInit() { initializing++; }
+
+        public void EndInit()
+        {
+            if (initializing > 0) initializing--;
+            Build();
+        }
+    }
+}
