@@ -8,6 +8,18 @@ namespace DevExpress.Utils
     {
         public ToolTipItemCollection Items { get; } = new ToolTipItemCollection();
 
+        public void Setup(SuperToolTipSetupArgs info)
+        {
+            Items.Clear();
+            if (!string.IsNullOrEmpty(info.Title.Text)) Items.Add(new ToolTipTitleItem { Text = info.Title.Text });
+            if (!string.IsNullOrEmpty(info.Contents.Text)) Items.Add(new ToolTipItem { Text = info.Contents.Text });
+            if (!string.IsNullOrEmpty(info.Footer.Text))
+            {
+                if (info.ShowFooterSeparator) Items.Add(new ToolTipSeparatorItem());
+                Items.Add(new ToolTipTitleItem { Text = info.Footer.Text });
+            }
+        }
+
         public override string ToString()
         {
             var lines = new List<string>();

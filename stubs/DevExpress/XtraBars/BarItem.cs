@@ -41,6 +41,7 @@ namespace DevExpress.XtraBars
         public BarItemPaintStyle PaintStyle { get; set; }
         public BarItemLinkAlignment Alignment { get; set; }
         public BarManager Manager { get; set; }
+        public DevExpress.Utils.SuperToolTip SuperTip { get; set; }
 
         public event ItemClickEventHandler ItemClick;
 
@@ -53,7 +54,7 @@ namespace DevExpress.XtraBars
             var e = new ItemClickEventArgs(this, link);
             OnClick(e);
             ItemClick?.Invoke(this, e);
-            if (Manager != null) Manager.RaiseItemClick(e);
+            if (Manager != null && !(Manager is RibbonBarManager)) Manager.RaiseItemClick(e);
             if (Ribbon != null) Ribbon.RaiseItemClick(e);
         }
 

@@ -14,7 +14,8 @@ namespace DevExpress.XtraBars
 
         public BarItemLink Add(BarItem item, bool beginGroup)
         {
-            var link = new BarItemLink(item) { BeginGroup = beginGroup };
+            var link = item is BarSubItem ? new BarSubItemLink(item) : item is BarButtonItem ? new BarButtonItemLink(item) : new BarItemLink(item);
+            link.BeginGroup = beginGroup;
             Add(link);
             return link;
         }

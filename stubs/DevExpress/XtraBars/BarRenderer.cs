@@ -80,7 +80,7 @@ namespace DevExpress.XtraBars
             if (!(ts is ToolStripTextBox))
             {
                 ts.Text = link.Caption;
-                ts.ToolTipText = string.IsNullOrEmpty(item.Hint) ? link.Caption : item.Hint;
+                ts.ToolTipText = item.SuperTip != null ? item.SuperTip.ToString() : string.IsNullOrEmpty(item.Hint) ? link.Caption : item.Hint;
                 Image img = null;
                 if (big) img = item.ImageOptions.LargeImage ?? ImageCollection.GetImage(largeImages, item.ImageOptions.LargeImageIndex);
                 if (img == null) img = item.ImageOptions.Image ?? ImageCollection.GetImage(images, item.ImageOptions.ImageIndex);

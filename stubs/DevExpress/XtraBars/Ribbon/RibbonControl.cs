@@ -23,6 +23,7 @@ namespace DevExpress.XtraBars.Ribbon
         public RibbonControl()
         {
             items = new BarItems(this);
+            Manager = new RibbonBarManager(this);
             pages = new RibbonPageCollection(this);
             pageCategories = new RibbonPageCategoryCollection(this);
             toolbar = new RibbonQuickAccessToolbar(this);
@@ -33,6 +34,13 @@ namespace DevExpress.XtraBars.Ribbon
             Dock = DockStyle.Top;
             Height = 120;
             tabs.SelectedIndexChanged += (s, e) => { if (!building) SelectedPageChanged?.Invoke(this, EventArgs.Empty); };
+            tabs.Selecting += (s, e) =>
+            {
+                if (building || SelectedPageChanging == null) return;
+                var args = new RibbonPageChangingEventArgs(e.TabPage == null ? null : e.TabPage.Tag as RibbonPage);
+                SelectedPageChanging(this, args);
+                e.Cancel = args.Cancel;
+            };
         }
 
         public BarItems Items { get { return items; } }
@@ -52,8 +60,17 @@ namespace DevExpress.XtraBars.Ribbon
 
         public event ItemClickEventHandler ItemClick;
         public event EventHandler SelectedPageChanged;
+        public event RibbonPageChangingEventHandler SelectedPageChanging;
+        public event RibbonMergeEventHandler BeforeUnMerge;
 
-        internal void RaiseItemClick(ItemClickEventArgs e) { ItemClick?.Invoke(this, e); }
+        /// <summary>The manager that is the sender of ItemClick.</summary>
+        public RibbonBarManager Manager { get; private set; }
+
+        internal void RaiseItemClick(ItemClickEventArgs e)
+        {
+            Manager.PressedLink = e.Link ?? new BarItemLink(e.Item);
+            ItemClick?.Invoke(Manager, e);
+        }
 
         /// <summary>The pages in the order they show: the ribbon's own, then those of visible categories.</summary>
         System.Collections.Generic.List<RibbonPage> ShownPages()

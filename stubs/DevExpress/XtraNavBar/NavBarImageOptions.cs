@@ -1,0 +1,9 @@
+// Stand-in for DevExpress the ImageOptions of DevExpress.XtraNavBar items and groups, written from this project's callers.
+namespace DevExpress.XtraNavBar
+{
+    public class NavBarImageOptions
+    {
+        public int LargeImageIndex { get; set; } = -1;
+        public int SmallImageIndex { get; set; } = -1;
+    }
+}
