@@ -45,6 +45,12 @@ namespace DevExpress.XtraEditors
             OnEditValueChanged();
         }
 
+        protected override void OnClick(EventArgs e)
+        {
+            base.OnClick(e);
+            properties.RaiseClick(this);
+        }
+
         protected virtual void OnEditValueChanged()
         {
             base.OnTextChanged(EventArgs.Empty);

@@ -43,6 +43,12 @@ namespace DevExpress.XtraGrid
                 if (table.IsCurrentCellDirty && table.CurrentCell is DataGridViewCheckBoxCell) table.CommitEdit(DataGridViewDataErrorContexts.Commit);
             };
             table.DataError += (s, e) => { e.ThrowException = false; };
+            table.CellClick += (s, e) =>
+            {
+                if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
+                var col = table.Columns[e.ColumnIndex].Tag as Columns.GridColumn;
+                if (col != null && col.ColumnEdit != null) col.ColumnEdit.RaiseClick(mainView);
+            };
             table.Click += (s, e) => { OnClick(e); if (mainView != null) mainView.RaiseClick(e); };
             table.DoubleClick += (s, e) => { OnDoubleClick(e); if (mainView != null) mainView.RaiseDoubleClick(e); };
             table.KeyDown += (s, e) => { OnKeyDown(e); if (mainView != null) mainView.RaiseKeyDown(e); };

@@ -38,6 +38,11 @@ namespace DevExpress.XtraEditors.Repository
 
         public event EventHandler EditValueChanged;
 
+        /// <summary>Raised when the editor, or a grid cell edited with this kind, is clicked.</summary>
+        public event EventHandler Click;
+
+        internal void RaiseClick(object sender) { Click?.Invoke(sender, EventArgs.Empty); }
+
         internal void RaiseEditValueChanged(object sender) { EditValueChanged?.Invoke(sender, EventArgs.Empty); }
 
         public void BeginInit() { }

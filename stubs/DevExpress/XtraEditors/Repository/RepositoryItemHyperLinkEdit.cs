@@ -6,8 +6,5 @@ namespace DevExpress.XtraEditors.Repository
     /// <summary>A link editor kind; a grid cell edited with it raises Click when clicked.</summary>
     public class RepositoryItemHyperLinkEdit : RepositoryItemButtonEdit
     {
-        public event EventHandler Click;
-
-        internal void RaiseClick(object sender) { Click?.Invoke(sender, EventArgs.Empty); }
     }
 }

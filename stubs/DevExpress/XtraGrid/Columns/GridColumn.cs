@@ -63,6 +63,12 @@ namespace DevExpress.XtraGrid.Columns
         public AppearanceObject AppearanceHeader { get { return appearanceHeader; } }
         public FormatInfo DisplayFormat { get { return displayFormat; } }
         public OptionsColumn OptionsColumn { get { return optionsColumn; } }
+        public Data.UnboundColumnType UnboundType { get; set; }
+        public string UnboundExpression { get; set; }
+
+        /// <summary>Whether the column's values come from CustomUnboundColumnData rather than the data source.</summary>
+        internal bool Unbound { get { return UnboundType != Data.UnboundColumnType.Bound; } }
+
         public int AbsoluteIndex { get { return View == null ? -1 : View.Columns.IndexOf(this); } }
 
         /// <summary>Sizes the column to its caption and the text of its cells.</summary>

@@ -83,6 +83,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 ConfigureTable(table);
             }
             finally { table.ResumeLayout(); }
+            Layout?.Invoke(this, EventArgs.Empty);
         }
 
         DataGridViewColumn MakeColumn(GridColumn c)
@@ -95,7 +96,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 col = new DataGridViewCheckBoxColumn();
             else
                 col = new DataGridViewTextBoxColumn();
-            col.DataPropertyName = c.FieldName;
+            col.DataPropertyName = c.Unbound ? "" : c.FieldName;
             col.HeaderText = c.Caption;
             col.Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name;
             col.Width = Math.Max(5, c.Width);
@@ -178,10 +179,39 @@ namespace DevExpress.XtraGrid.Views.Base
             return c != null ? c.FieldName : Convert.ToString(column);
         }
 
-        public object GetRowCellValue(int rowHandle, GridColumn column) { return GetRowCellValue(rowHandle, column == null ? null : column.FieldName); }
+        readonly Dictionary<object, Dictionary<GridColumn, object>> unboundValues = new Dictionary<object, Dictionary<GridColumn, object>>();
+
+        public object GetRowCellValue(int rowHandle, GridColumn column)
+        {
+            if (column == null || !column.Unbound) return GetRowCellValue(rowHandle, column == null ? null : column.FieldName);
+            object row = GetRow(rowHandle);
+            if (row == null) return null;
+            Dictionary<GridColumn, object> kept;
+            object value = null;
+            if (unboundValues.TryGetValue(row, out kept)) kept.TryGetValue(column, out value);
+            if (CustomUnboundColumnData != null)
+            {
+                var e = new CustomColumnDataEventArgs(column, GetDataSourceRowIndex(rowHandle), row, value, true);
+                CustomUnboundColumnData(this, e);
+                value = e.Value;
+            }
+            return value;
+        }
+
+        void SetUnbound(int rowHandle, GridColumn column, object value)
+        {
+            object row = GetRow(rowHandle);
+            if (row == null) return;
+            Dictionary<GridColumn, object> kept;
+            if (!unboundValues.TryGetValue(row, out kept)) unboundValues[row] = kept = new Dictionary<GridColumn, object>();
+            kept[column] = value;
+            CustomUnboundColumnData?.Invoke(this, new CustomColumnDataEventArgs(column, GetDataSourceRowIndex(rowHandle), row, value, false));
+        }
 
         public object GetRowCellValue(int rowHandle, string fieldName)
         {
+            var c = columns.ColumnByFieldName(fieldName);
+            if (c != null && c.Unbound) return GetRowCellValue(rowHandle, c);
             object row = GetRow(rowHandle);
             return row == null ? null : ListSource.Field(row, fieldName);
         }
@@ -196,6 +226,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             var c = columns.ColumnByFieldName(fieldName);
             return c == null ? Convert.ToString(GetRowCellValue(rowHandle, fieldName)) : GetRowCellDisplayText(rowHandle, c);
+
         }
 
         internal string DisplayTextOf(int rowHandle, GridColumn column, object value)
@@ -221,7 +252,18 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public string GetFocusedRowCellDisplayText(string fieldName) { return GetRowCellDisplayText(FocusedRowHandle, fieldName); }
 
-        public void SetRowCellValue(int rowHandle, GridColumn column, object value) { SetRowCellValue(rowHandle, column == null ? null : column.FieldName, value); }
+        public void SetRowCellValue(int rowHandle, GridColumn column, object value)
+        {
+            if (column != null && column.Unbound)
+            {
+                SetUnbound(Resolve(rowHandle), column, value);
+                int h = Resolve(rowHandle);
+                if (Table != null && h >= 0 && h < Table.RowCount) Table.InvalidateRow(h);
+                CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(h, column, value));
+                return;
+            }
+            SetRowCellValue(rowHandle, column == null ? null : column.FieldName, value);
+        }
 
         public void SetRowCellValue(int rowHandle, string fieldName, object value)
         {
@@ -449,9 +491,11 @@ namespace DevExpress.XtraGrid.Views.Base
         public void ClearColumnsFilter() { ActiveFilterString = ""; }
 
         public event FocusedRowChangedEventHandler FocusedRowChanged;
+        public event EventHandler Layout;
         public event EventHandler FocusedRowObjectChanged;
         public event CellValueChangedEventHandler CellValueChanged;
         public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;
+        public event CustomColumnDataEventHandler CustomUnboundColumnData;
         public event EventHandler ColumnFilterChanged;
         public event Grid.InitNewRowEventHandler InitNewRow;
 

@@ -61,7 +61,11 @@ namespace DevExpress.XtraGrid.Views.Grid
             var column = t.Columns[e.ColumnIndex].Tag as GridColumn;
             if (column == null) return;
             object value = GetRowCellValue(e.RowIndex, column);
-            if (!(t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn))
+            if (t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn)
+            {
+                if (column.Unbound) { e.Value = value; e.FormattingApplied = true; }
+            }
+            else
             {
                 e.Value = DisplayTextOf(e.RowIndex, column, value);
                 e.FormattingApplied = true;

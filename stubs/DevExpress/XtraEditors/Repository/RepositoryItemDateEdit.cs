@@ -1,0 +1,16 @@
+// Stand-in for DevExpress DevExpress.XtraEditors.Repository.RepositoryItemDateEdit, written from this project's callers.
+using System;
+using DevExpress.Utils;
+
+namespace DevExpress.XtraEditors.Repository
+{
+    public class RepositoryItemDateEdit : RepositoryItemPopupBase
+    {
+        DateTime minValue = DateTime.MinValue, maxValue = DateTime.MaxValue;
+
+        public RepositoryItemDateEdit() { }
+
+        public DateTime MinValue { get { return minValue; } set { minValue = value; Refresh(); } }
+        public DateTime MaxValue { get { return maxValue; } set { maxValue = value; Refresh(); } }
+    }
+}

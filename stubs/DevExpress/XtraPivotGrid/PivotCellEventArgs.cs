@@ -1,0 +1,20 @@
+// Stand-in for DevExpress DevExpress.XtraPivotGrid.PivotCellEventArgs, written from this project's callers.
+using System;
+
+namespace DevExpress.XtraPivotGrid
+{
+    /// <summary>A cell of a pivot grid: its data field, value and the records summarised in it.</summary>
+    public class PivotCellEventArgs : EventArgs
+    {
+        readonly PivotGridControl.Cell cell;
+
+        internal PivotCellEventArgs(PivotGridControl.Cell cell) { this.cell = cell; }
+
+        public PivotGridField DataField { get { return cell.DataField; } }
+        public object Value { get { return cell.Value; } }
+        public int RowIndex { get { return cell.RowIndex; } }
+        public int ColumnIndex { get { return cell.ColumnIndex; } }
+
+        public PivotDrillDownDataSource CreateDrillDownDataSource() { return cell.Owner.DrillDown(cell); }
+    }
+}

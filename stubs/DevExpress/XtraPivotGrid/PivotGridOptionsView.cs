@@ -1,0 +1,15 @@
+// Stand-in for DevExpress DevExpress.XtraPivotGrid.PivotGridOptionsView, written from this project's callers.
+namespace DevExpress.XtraPivotGrid
+{
+    /// <summary>Which totals a pivot grid shows.</summary>
+    public class PivotGridOptionsView
+    {
+        public bool ShowColumnTotals { get; set; } = true;
+        public bool ShowRowTotals { get; set; } = true;
+        public bool ShowColumnGrandTotals { get; set; } = true;
+        public bool ShowRowGrandTotals { get; set; } = true;
+        public bool ShowTotalsForSingleValues { get; set; }
+        public bool ShowGrandTotalsForSingleValues { get; set; }
+        public bool ShowFilterHeaders { get; set; } = true;
+    }
+}
