@@ -30,6 +30,7 @@ namespace DevExpress.XtraGrid
             table.BorderStyle = System.Windows.Forms.BorderStyle.None;
             table.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             table.CurrentCellChanged += (s, e) => { var v = mainView as ColumnView; if (v != null) v.OnFocusChanged(); };
+            table.SelectionChanged += (s, e) => { var v = mainView as ColumnView; if (v != null) v.OnSelectionChanged(); };
             table.CellFormatting += (s, e) => { var v = mainView as GridView; if (v != null) v.FormatCell(e); };
             table.CellValueChanged += (s, e) =>
             {

@@ -92,6 +92,8 @@ namespace DevExpress.XtraGrid.Views.Base
             var check = c.ColumnEdit as RepositoryItemCheckEdit;
             if (check != null)
                 col = new DataGridViewCheckBoxColumn { TrueValue = check.ValueChecked, FalseValue = check.ValueUnchecked };
+            else if (c.ColumnEdit is RepositoryItemPictureEdit)
+                col = new DataGridViewImageColumn { ImageLayout = DataGridViewImageCellLayout.Zoom };
             else if (IsBoolean(c.FieldName) && c.ColumnEdit == null)
                 col = new DataGridViewCheckBoxColumn();
             else
@@ -233,7 +235,13 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             string text;
             var look = column.ColumnEdit as RepositoryItemLookUpEditBase;
-            if (look != null)
+            var images = column.ColumnEdit as RepositoryItemImageComboBox;
+            if (images != null)
+            {
+                var item = images.Items.GetItem(value);
+                text = item == null ? "" : item.Description;
+            }
+            else if (look != null)
             {
                 object row = look.GetDataSourceRowByKeyValue(value);
                 text = row == null ? "" : look.DisplayOf(row);
@@ -489,6 +497,23 @@ namespace DevExpress.XtraGrid.Views.Base
         }
 
         public void ClearColumnsFilter() { ActiveFilterString = ""; }
+
+        public event Data.SelectionChangedEventHandler SelectionChanged;
+
+        List<int> lastSelection = new List<int>();
+
+        /// <summary>Raises SelectionChanged once for each row that entered or left the selection.</summary>
+        internal void OnSelectionChanged()
+        {
+            var now = new List<int>(GetSelectedRows());
+            var before = lastSelection;
+            lastSelection = now;
+            if (SelectionChanged == null) return;
+            foreach (int r in now)
+                if (!before.Contains(r)) SelectionChanged(this, new Data.SelectionChangedEventArgs(System.ComponentModel.CollectionChangeAction.Add, r));
+            foreach (int r in before)
+                if (!now.Contains(r)) SelectionChanged(this, new Data.SelectionChangedEventArgs(System.ComponentModel.CollectionChangeAction.Remove, r));
+        }
 
         public event FocusedRowChangedEventHandler FocusedRowChanged;
         public event EventHandler Layout;

@@ -61,7 +61,16 @@ namespace DevExpress.XtraGrid.Views.Grid
             var column = t.Columns[e.ColumnIndex].Tag as GridColumn;
             if (column == null) return;
             object value = GetRowCellValue(e.RowIndex, column);
-            if (t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn)
+            if (t.Columns[e.ColumnIndex] is DataGridViewImageColumn)
+            {
+                var bytes = value as byte[];
+                if (bytes != null)
+                {
+                    try { e.Value = Image.FromStream(new System.IO.MemoryStream(bytes)); } catch (ArgumentException) { e.Value = null; }
+                    e.FormattingApplied = true;
+                }
+            }
+            else if (t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn)
             {
                 if (column.Unbound) { e.Value = value; e.FormattingApplied = true; }
             }
