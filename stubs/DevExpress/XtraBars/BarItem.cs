@@ -31,6 +31,7 @@ namespace DevExpress.XtraBars
         public string Hint { get; set; }
         public string Description { get; set; }
         public bool Enabled { get { return enabled; } set { enabled = value; OnChanged(); } }
+        public bool Visible { get { return Shown; } set { Visibility = value ? BarItemVisibility.Always : BarItemVisibility.Never; } }
         public BarItemVisibility Visibility { get { return visibility; } set { visibility = value; OnChanged(); } }
         public BarItemImageOptions ImageOptions { get { return imageOptions; } }
         public Image Glyph { get { return imageOptions.Image; } set { imageOptions.Image = value; } }
@@ -42,6 +43,8 @@ namespace DevExpress.XtraBars
         public BarItemLinkAlignment Alignment { get; set; }
         public BarManager Manager { get; set; }
         public DevExpress.Utils.SuperToolTip SuperTip { get; set; }
+        public BarManagerCategory Category { get; set; }
+        public System.Guid CategoryGuid { get; set; }
 
         public event ItemClickEventHandler ItemClick;
 

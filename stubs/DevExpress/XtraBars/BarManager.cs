@@ -28,6 +28,7 @@ namespace DevExpress.XtraBars
         public object Images { get; set; }
         public object LargeImages { get; set; }
         public bool AllowCustomization { get; set; } = true;
+        public BarManagerCategoryCollection Categories { get; } = new BarManagerCategoryCollection();
         public bool AllowQuickCustomization { get; set; } = true;
 
         public event ItemClickEventHandler ItemClick;

@@ -58,6 +58,9 @@ namespace DevExpress.XtraEditors
 
         public IStyleController StyleController { get; set; }
 
+        /// <summary>The bar manager or ribbon whose look the editor's menus take.</summary>
+        public object MenuManager { get; set; }
+
         public bool ShowToolTips { get; set; } = true;
 
         public string ToolTip

@@ -103,6 +103,8 @@ namespace DevExpress.XtraGrid
         public XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new XtraEditors.Repository.RepositoryItemCollection();
 
         public bool UseEmbeddedNavigator { get; set; }
+        public object MenuManager { get; set; }
+        public GridLevelNode LevelTree { get; } = new GridLevelNode();
 
         void Rebind()
         {

@@ -28,6 +28,8 @@ namespace DevExpress.XtraSplashScreen
         /// <summary>The manager whose form is shown (the last one shown), or null.</summary>
         public static SplashScreenManager Default { get; private set; }
 
+        public int ClosingDelay { get; set; }
+
         public bool IsSplashFormVisible { get { return form != null && !form.IsDisposed && form.Visible; } }
 
         public void ShowWaitForm()

@@ -18,6 +18,8 @@ namespace DevExpress.XtraWaitForm
         public ProgressPanel()
         {
             appearance.Changed += (s, e) => appearance.ApplyTo(this);
+            AppearanceCaption.Changed += (s, e) => AppearanceCaption.ApplyTo(caption);
+            AppearanceDescription.Changed += (s, e) => AppearanceDescription.ApplyTo(description);
             SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             Controls.Add(bar);
             Controls.Add(description);
@@ -27,6 +29,8 @@ namespace DevExpress.XtraWaitForm
         }
 
         public AppearanceObject Appearance { get { return appearance; } }
+        public AppearanceObject AppearanceCaption { get; } = new AppearanceObject();
+        public AppearanceObject AppearanceDescription { get; } = new AppearanceObject();
         public bool AutoHeight { get; set; }
         public int BarAnimationElementThickness { get { return bar.Height; } set { bar.Height = value * 4; } }
         public bool ShowCaption { get { return showCaption; } set { showCaption = value; caption.Visible = value; } }

@@ -20,6 +20,12 @@ namespace DevExpress.XtraBars.Ribbon
         public string Name { get; set; }
         public string Text { get { return text; } set { text = value ?? ""; Refresh(); } }
         public bool Visible { get { return visible; } set { visible = value; Refresh(); } }
+        public BarItemVisibility Visibility
+        {
+            get { return visible ? BarItemVisibility.Always : BarItemVisibility.Never; }
+            set { Visible = value == BarItemVisibility.Always || value == BarItemVisibility.OnlyInRuntime; }
+        }
+
         public bool ShowCaptionButton { get; set; } = true;
         public bool AllowTextClipping { get; set; } = true;
         public object Tag { get; set; }

@@ -7,6 +7,16 @@ namespace DevExpress.XtraEditors.Repository
         string caption = "";
         object valueChecked = true, valueUnchecked = false, valueGrayed;
 
+        public DevExpress.XtraEditors.Controls.CheckStyles CheckStyle { get; set; }
+        public DevExpress.XtraEditors.Controls.StyleIndeterminate NullStyle { get; set; }
+        public DevExpress.Utils.GroupElementLocation GlyphAlignment { get; set; }
+        public CheckEditImageOptions ImageOptions { get; } = new CheckEditImageOptions();
+        public System.Drawing.Image PictureChecked { get { return ImageOptions.ImageChecked; } set { ImageOptions.ImageChecked = value; } }
+        public System.Drawing.Image PictureUnchecked { get { return ImageOptions.ImageUnchecked; } set { ImageOptions.ImageUnchecked = value; } }
+        public System.Drawing.Image PictureGrayed { get { return ImageOptions.ImageGrayed; } set { ImageOptions.ImageGrayed = value; } }
+        public string DisplayValueChecked { get; set; }
+        public string DisplayValueUnchecked { get; set; }
+        public string DisplayValueGrayed { get; set; }
         public string Caption { get { return caption; } set { caption = value; Refresh(); } }
         public object ValueChecked { get { return valueChecked; } set { valueChecked = value; Refresh(); } }
         public object ValueUnchecked { get { return valueUnchecked; } set { valueUnchecked = value; Refresh(); } }

@@ -10,6 +10,8 @@ namespace DevExpress.XtraEditors.Repository
 
         public RepositoryItemDateEdit() { }
 
+        public RepositoryItemTimeEdit CalendarTimeProperties { get; } = new RepositoryItemTimeEdit();
+
         public DateTime MinValue { get { return minValue; } set { minValue = value; Refresh(); } }
         public DateTime MaxValue { get { return maxValue; } set { maxValue = value; Refresh(); } }
     }

@@ -3,5 +3,6 @@ namespace DevExpress.XtraEditors.Repository
 {
     public class RepositoryItemLookUpEdit : RepositoryItemLookUpEditBase
     {
+        public DevExpress.XtraEditors.Controls.LookUpColumnInfoCollection Columns { get; } = new DevExpress.XtraEditors.Controls.LookUpColumnInfoCollection();
     }
 }

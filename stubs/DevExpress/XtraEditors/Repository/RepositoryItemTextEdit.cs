@@ -10,6 +10,9 @@ namespace DevExpress.XtraEditors.Repository
         bool useSystemPasswordChar;
         CharacterCasing characterCasing;
 
+        public DevExpress.XtraEditors.Mask.MaskProperties Mask { get; } = new DevExpress.XtraEditors.Mask.MaskProperties();
+        public DevExpress.Utils.FormatInfo DisplayFormat { get; } = new DevExpress.Utils.FormatInfo();
+        public DevExpress.Utils.FormatInfo EditFormat { get; } = new DevExpress.Utils.FormatInfo();
         public int MaxLength { get { return maxLength; } set { maxLength = value; Refresh(); } }
         public char PasswordChar { get { return passwordChar; } set { passwordChar = value; Refresh(); } }
         public bool UseSystemPasswordChar { get { return useSystemPasswordChar; } set { useSystemPasswordChar = value; Refresh(); } }

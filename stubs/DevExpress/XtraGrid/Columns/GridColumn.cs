@@ -33,6 +33,7 @@ namespace DevExpress.XtraGrid.Columns
         public string FieldName { get { return fieldName; } set { fieldName = value ?? ""; Changed(); } }
         public string Caption { get { return string.IsNullOrEmpty(caption) ? fieldName : caption; } set { caption = value; Changed(); } }
         public string CustomizationCaption { get; set; }
+        public string ToolTip { get; set; }
         public object Tag { get; set; }
 
         /// <summary>A visible column has a VisibleIndex of 0 or more.</summary>
@@ -64,6 +65,20 @@ namespace DevExpress.XtraGrid.Columns
         public FormatInfo DisplayFormat { get { return displayFormat; } }
         public OptionsColumn OptionsColumn { get { return optionsColumn; } }
         public Data.UnboundColumnType UnboundType { get; set; }
+        public FixedStyle Fixed { get; set; }
+        public GridColumnSummaryItemCollection Summary { get; } = new GridColumnSummaryItemCollection();
+
+        /// <summary>The first of Summary (made empty when there is none).</summary>
+        public GridColumnSummaryItem SummaryItem
+        {
+            get
+            {
+                foreach (var s in Summary) { var c = s as GridColumnSummaryItem; if (c != null) return c; }
+                var item = new GridColumnSummaryItem { FieldName = fieldName };
+                Summary.Add(item);
+                return item;
+            }
+        }
         public string UnboundExpression { get; set; }
 
         /// <summary>Whether the column's values come from CustomUnboundColumnData rather than the data source.</summary>

@@ -12,5 +12,6 @@ namespace DevExpress.XtraGrid.Columns
         public bool AllowMove { get; set; } = true;
         public bool AllowSort { get; set; } = true;
         public bool FixedWidth { get; set; }
+        public bool AllowShowHide { get; set; } = true;
     }
 }

@@ -100,6 +100,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 col = new DataGridViewTextBoxColumn();
             col.DataPropertyName = c.Unbound ? "" : c.FieldName;
             col.HeaderText = c.Caption;
+            col.ToolTipText = c.ToolTip;
             col.Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name;
             col.Width = Math.Max(5, c.Width);
             col.FillWeight = Math.Max(1, c.Width);

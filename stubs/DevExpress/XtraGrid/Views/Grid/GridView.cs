@@ -30,9 +30,11 @@ namespace DevExpress.XtraGrid.Views.Grid
         public GridOptionsBehavior OptionsBehavior { get { return optionsBehavior; } }
         public GridOptionsSelection OptionsSelection { get { return optionsSelection; } }
         public GridOptionsPrint OptionsPrint { get { return optionsPrint; } }
+        public GridOptionsMenu OptionsMenu { get; } = new GridOptionsMenu();
         public GridViewAppearances Appearance { get { return appearance; } }
 
         public XtraEditors.Controls.BorderStyles BorderStyle { get; set; }
+        public GridGroupSummaryItemCollection GroupSummary { get; } = new GridGroupSummaryItemCollection();
 
         internal override bool AutoPopulate { get { return optionsBehavior.AutoPopulateColumns; } }
 

@@ -1,0 +1,13 @@
+// Stand-in for DevExpress DevExpress.XtraGrid.GridGroupSummaryItemCollection, written from this project's callers.
+using System.Collections.ObjectModel;
+
+namespace DevExpress.XtraGrid
+{
+    public class GridGroupSummaryItemCollection : Collection<GridSummaryItem>
+    {
+        public void AddRange(GridSummaryItem[] items)
+        {
+            foreach (var i in items) Add(i);
+        }
+    }
+}
