@@ -66,5 +66,8 @@ namespace DevExpress.Utils
             font = null; foreColor = backColor = backColor2 = borderColor = Color.Empty; image = null;
             OnChanged();
         }
+
+        public FontStyle FontStyleDelta { get; set; }
+
     }
 }

@@ -75,5 +75,15 @@ namespace DevExpress.XtraEditors
         }
 
         public Controls.BorderStyles BorderStyle { get; set; }
+
+        SuperToolTip superTip;
+
+        /// <summary>A tooltip of several lines, shown as its text.</summary>
+        public SuperToolTip SuperTip
+        {
+            get { return superTip; }
+            set { superTip = value; ToolTip = value == null ? null : value.ToString(); }
+        }
+
     }
 }

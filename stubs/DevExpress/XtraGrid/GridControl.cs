@@ -14,6 +14,9 @@ namespace DevExpress.XtraGrid
         public const int NewItemRowHandle = int.MinValue + 1;
 
         readonly DataGridView table = new DataGridView();
+        readonly Label caption = new Label { Dock = DockStyle.Top, Height = 22, TextAlign = System.Drawing.ContentAlignment.MiddleCenter, Visible = false };
+        readonly TextBox findBox = new TextBox { Dock = DockStyle.Top, Visible = false };
+        readonly Label footer = new Label { Dock = DockStyle.Bottom, Height = 20, TextAlign = System.Drawing.ContentAlignment.MiddleRight, Visible = false, BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle };
         BaseView mainView;
         object dataSource;
         string dataMember = "";
@@ -58,6 +61,11 @@ namespace DevExpress.XtraGrid
             table.MouseDown += (s, e) => { OnMouseDown(e); if (mainView != null) mainView.RaiseMouseDown(e); };
             table.MouseUp += (s, e) => { OnMouseUp(e); if (mainView != null) mainView.RaiseMouseUp(e); };
             Controls.Add(table);
+            Controls.Add(findBox);
+            Controls.Add(caption);
+            Controls.Add(footer);
+            findBox.TextChanged += (s, e) => Find(findBox.Text);
+            table.DataBindingComplete += (s, e) => ShowParts();
             Size = new System.Drawing.Size(400, 200);
         }
 
@@ -105,6 +113,86 @@ namespace DevExpress.XtraGrid
         public bool UseEmbeddedNavigator { get; set; }
         public object MenuManager { get; set; }
         public GridLevelNode LevelTree { get; } = new GridLevelNode();
+
+        /// <summary>Shows the main view's caption and footer totals as its options say.</summary>
+        internal void ShowParts()
+        {
+            var view = mainView as GridView;
+            caption.Visible = view != null && view.OptionsView.ShowViewCaption;
+            if (view != null) caption.Text = view.ViewCaption;
+            var totals = new System.Collections.Generic.List<string>();
+            if (view != null && view.OptionsView.ShowFooter)
+                foreach (var c in view.Columns)
+                    foreach (var item in c.Summary)
+                    {
+                        if (item.SummaryType == DevExpress.Data.SummaryItemType.None) continue;
+                        string field = string.IsNullOrEmpty(item.FieldName) ? c.FieldName : item.FieldName;
+                        var values = new System.Collections.Generic.List<object>();
+                        for (int r = 0; r < view.RowCount; r++) values.Add(view.GetRowCellValue(r, field));
+                        item.SummaryValue = item.Compute(values);
+                        totals.Add(c.Caption + ": " + item.GetDisplayText(item.SummaryValue));
+                    }
+            footer.Text = string.Join("    ", totals);
+            footer.Visible = totals.Count > 0;
+        }
+
+        internal bool FindPanelVisible
+        {
+            get { return findBox.Visible; }
+            set
+            {
+                findBox.Visible = value;
+                if (!value && findBox.Text.Length > 0) findBox.Text = "";
+            }
+        }
+
+        /// <summary>Keeps the rows with a shown column containing the text.</summary>
+        void Find(string text)
+        {
+            var view = mainView as GridView;
+            if (view == null) return;
+            var parts = new System.Collections.Generic.List<string>();
+            string quoted = (text ?? "").Replace("'", "''").Replace("[", "[[]").Replace("%", "[%]").Replace("*", "[*]");
+            if (quoted.Length > 0)
+                foreach (var c in view.Columns)
+                    if (c.Visible && !c.Unbound && !string.IsNullOrEmpty(c.FieldName))
+                        parts.Add("Convert([" + c.FieldName + "], 'System.String') LIKE '%" + quoted + "%'");
+            view.ActiveFilterString = string.Join(" OR ", parts);
+        }
+
+        void Contents(out System.Collections.Generic.List<string> headers, out System.Collections.Generic.List<object[]> rows)
+        {
+            var view = mainView as GridView;
+            headers = new System.Collections.Generic.List<string>();
+            rows = new System.Collections.Generic.List<object[]>();
+            if (view != null) view.GetTable(out headers, out rows);
+        }
+
+        public void ShowPrintPreview()
+        {
+            System.Collections.Generic.List<string> headers; System.Collections.Generic.List<object[]> rows;
+            Contents(out headers, out rows);
+            XtraPrinting.TablePrinter.Preview(Text, headers, rows);
+        }
+
+        public void Print()
+        {
+            System.Collections.Generic.List<string> headers; System.Collections.Generic.List<object[]> rows;
+            Contents(out headers, out rows);
+            XtraPrinting.TablePrinter.Print(Text, headers, rows);
+        }
+
+        public void ExportToXlsx(string filePath) { Export.TableWriter.Write((GridView)MainView, filePath, "xlsx"); }
+        public void ExportToXlsx(string filePath, XtraPrinting.XlsxExportOptions options) { ExportToXlsx(filePath); }
+        public void ExportToXls(string filePath) { Export.TableWriter.Write((GridView)MainView, filePath, "xls"); }
+        public void ExportToXls(string filePath, XtraPrinting.XlsExportOptions options) { ExportToXls(filePath); }
+
+        public void ExportToPdf(string filePath)
+        {
+            System.Collections.Generic.List<string> headers; System.Collections.Generic.List<object[]> rows;
+            Contents(out headers, out rows);
+            XtraPrinting.TablePrinter.WritePdf(filePath, headers, rows);
+        }
 
         void Rebind()
         {

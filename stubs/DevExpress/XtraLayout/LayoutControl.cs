@@ -54,5 +54,18 @@ namespace DevExpress.XtraLayout
             if (initializing > 0) initializing--;
             PerformLayout();
         }
+
+        public OptionsCustomizationForm OptionsCustomizationForm { get; } = new OptionsCustomizationForm();
+
+        /// <summary>Items hidden from the layout (offered in the customization form, which the stand-in lacks).</summary>
+        public System.Collections.Generic.List<BaseLayoutItem> HiddenItems { get; } = new System.Collections.Generic.List<BaseLayoutItem>();
+
+        public LayoutControlGroup AddGroup(string text)
+        {
+            var g = new LayoutControlGroup { Text = text };
+            root.Items.Add(g);
+            return g;
+        }
+
     }
 }

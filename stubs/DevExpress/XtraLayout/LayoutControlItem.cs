@@ -68,5 +68,14 @@ namespace DevExpress.XtraLayout
             public static int Min(int a, int b) { return a < b ? a : b; }
             public static int Max(int a, int b) { return a > b ? a : b; }
         }
+
+        public bool Enabled
+        {
+            get { return control == null || control.Enabled; }
+            set { if (control != null) control.Enabled = value; }
+        }
+
+        public DevExpress.Utils.VertAlignment ContentVertAlignment { get; set; }
+
     }
 }

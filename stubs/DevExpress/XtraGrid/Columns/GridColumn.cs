@@ -90,5 +90,23 @@ namespace DevExpress.XtraGrid.Columns
         public void BestFit() { var g = View as Views.Grid.GridView; if (g != null) g.BestFitColumn(this); }
 
         public override string ToString() { return Caption; }
+
+        public OptionsColumnFilter OptionsFilter { get; } = new OptionsColumnFilter();
+
+        DevExpress.Data.ColumnSortOrder sortOrder;
+
+        /// <summary>Sorts the view's rows by this column alone (None removes the sort).</summary>
+        public DevExpress.Data.ColumnSortOrder SortOrder
+        {
+            get { return sortOrder; }
+            set
+            {
+                sortOrder = value;
+                var g = View as Views.Grid.GridView;
+                if (g == null) return;
+                g.SortInfo.ClearAndAddRange(value == DevExpress.Data.ColumnSortOrder.None ? new GridColumnSortInfo[0] : new[] { new GridColumnSortInfo(this, value) });
+            }
+        }
+
     }
 }

@@ -10,5 +10,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool ExpandAllDetails { get; set; }
         public bool ExpandAllGroups { get; set; } = true;
         public bool PrintDetails { get; set; }
+        public bool PrintFilterInfo { get; set; }
+
     }
 }

@@ -9,5 +9,11 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool MultiSelect { get { return multiSelect; } set { multiSelect = value; Changed?.Invoke(); } }
         public bool EnableAppearanceFocusedCell { get; set; } = true;
         public bool EnableAppearanceFocusedRow { get; set; } = true;
+        GridMultiSelectMode multiSelectMode;
+
+        public GridMultiSelectMode MultiSelectMode { get { return multiSelectMode; } set { multiSelectMode = value; Changed?.Invoke(); } }
+        public DevExpress.Utils.DefaultBoolean ShowCheckBoxSelectorInGroupRow { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
+        public bool EnableAppearanceHideSelection { get; set; } = true;
+
     }
 }

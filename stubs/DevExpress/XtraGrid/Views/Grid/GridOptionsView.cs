@@ -14,5 +14,13 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool ShowAutoFilterRow { get; set; }
         public bool EnableAppearanceEvenRow { get; set; }
         public bool EnableAppearanceOddRow { get; set; }
+        public bool ShowViewCaption { get; set; }
+        public bool ShowPreview { get; set; }
+        public bool AutoCalcPreviewLineCount { get; set; }
+        public DevExpress.Utils.DefaultBoolean ColumnHeaderAutoHeight { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
+        public GridBestFitMode BestFitMode { get; set; }
+        public GroupFooterShowMode GroupFooterShowMode { get; set; }
+        public DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum ShowButtonMode { get; set; }
+
     }
 }

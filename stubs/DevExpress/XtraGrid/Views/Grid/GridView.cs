@@ -21,7 +21,9 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         public GridView()
         {
-            optionsView.Changed = optionsBehavior.Changed = optionsSelection.Changed = appearance.Changed = () => { if (Table != null) ConfigureTable(Table); };
+            optionsView.Changed = optionsBehavior.Changed = optionsSelection.Changed = appearance.Changed = OptionsCustomization.Changed = () => { if (Table != null) ConfigureTable(Table); };
+            OptionsFind.Changed = () => { if (GridControl != null && OptionsFind.AlwaysVisible) GridControl.FindPanelVisible = true; };
+            SortInfo.Changed = ApplySort;
         }
 
         public GridView(GridControl ownerGrid) : this() { GridControl = ownerGrid; }
@@ -44,7 +46,11 @@ namespace DevExpress.XtraGrid.Views.Grid
             t.AllowUserToAddRows = false;
             t.AllowUserToDeleteRows = false;
             t.MultiSelect = optionsSelection.MultiSelect;
-            t.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
+            t.SelectionMode = optionsSelection.MultiSelectMode == GridMultiSelectMode.CellSelect ? DataGridViewSelectionMode.CellSelect : DataGridViewSelectionMode.FullRowSelect;
+            t.AllowUserToResizeColumns = OptionsCustomization.AllowColumnResizing;
+            t.AllowUserToOrderColumns = OptionsCustomization.AllowColumnMoving;
+            if (!OptionsCustomization.AllowSort) foreach (DataGridViewColumn c in t.Columns) c.SortMode = DataGridViewColumnSortMode.NotSortable;
+            if (GridControl != null) GridControl.ShowParts();
             t.RowHeadersVisible = optionsView.ShowIndicator;
             t.ColumnHeadersVisible = optionsView.ShowColumnHeaders;
             t.AutoSizeColumnsMode = optionsView.ColumnAutoWidth ? DataGridViewAutoSizeColumnsMode.Fill : DataGridViewAutoSizeColumnsMode.None;
@@ -81,12 +87,18 @@ namespace DevExpress.XtraGrid.Views.Grid
                 e.Value = DisplayTextOf(e.RowIndex, column, value);
                 e.FormattingApplied = true;
             }
-            if (RowStyle == null && RowCellStyle == null) return;
             var look = new AppearanceObject();
+            foreach (var rule in FormatRules)
+            {
+                if (!rule.Enabled || rule.Rule == null) continue;
+                var tested = rule.Column ?? column;
+                bool here = rule.ApplyToRow || (rule.ColumnApplyTo ?? tested) == column;
+                if (here && rule.Rule.Matches(GetRowCellValue(e.RowIndex, tested))) look.Assign(rule.Rule.Look);
+            }
             if (RowStyle != null) RowStyle(this, new RowStyleEventArgs(e.RowIndex, look));
             if (RowCellStyle != null) RowCellStyle(this, new RowCellStyleEventArgs(e.RowIndex, column, value, look));
             look.ApplyTo(e.CellStyle);
-            if (!look.BackColor.IsEmpty) e.CellStyle.SelectionBackColor = ControlPaint.Dark(look.BackColor, 0.1f);
+            if (!look.BackColor.IsEmpty && look.BackColor.A == 255) e.CellStyle.SelectionBackColor = ControlPaint.Dark(look.BackColor, 0.1f);
         }
 
         internal void BestFitColumn(GridColumn column)
@@ -135,5 +147,42 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         public event RowStyleEventHandler RowStyle;
         public event RowCellStyleEventHandler RowCellStyle;
+
+        public GridOptionsCustomization OptionsCustomization { get; } = new GridOptionsCustomization();
+        public Base.ColumnViewOptionsFind OptionsFind { get; } = new Base.ColumnViewOptionsFind();
+        public GridOptionsEditForm OptionsEditForm { get; } = new GridOptionsEditForm();
+        public GridOptionsNavigation OptionsNavigation { get; } = new GridOptionsNavigation();
+        public GridViewPrintAppearances AppearancePrint { get; } = new GridViewPrintAppearances();
+        public GridFormatRuleCollection FormatRules { get; } = new GridFormatRuleCollection();
+        public Columns.GridColumnSortInfoCollection SortInfo { get; } = new Columns.GridColumnSortInfoCollection();
+
+        string viewCaption = "";
+        public string ViewCaption { get { return viewCaption; } set { viewCaption = value ?? ""; if (GridControl != null) GridControl.ShowParts(); } }
+        public string PreviewFieldName { get; set; }
+        public string NewItemRowText { get; set; }
+        public Rectangle CustomizationFormBounds { get; set; }
+
+        /// <summary>Rows are not grouped in the stand-in, so there are no groups to expand or count.</summary>
+        public int GroupCount { get { return 0; } }
+        public void ExpandAllGroups() { }
+        public void CollapseAllGroups() { }
+
+        public bool IsFindPanelVisible { get { return GridControl != null && GridControl.FindPanelVisible; } }
+
+        public void ShowFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = true; }
+
+        public void HideFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = false; }
+
+        /// <summary>Sorts the shown rows by SortInfo (a DataView sort expression for tables).</summary>
+        void ApplySort()
+        {
+            var parts = new List<string>();
+            foreach (var s in SortInfo)
+                if (s.Column != null && !string.IsNullOrEmpty(s.Column.FieldName) && s.SortOrder != DevExpress.Data.ColumnSortOrder.None)
+                    parts.Add("[" + s.Column.FieldName + "]" + (s.SortOrder == DevExpress.Data.ColumnSortOrder.Descending ? " DESC" : ""));
+            try { Source.Sort = parts.Count == 0 ? null : string.Join(", ", parts); }
+            catch (Exception ex) when (ex is ArgumentException || ex is NotSupportedException || ex is IndexOutOfRangeException) { }
+        }
+
     }
 }

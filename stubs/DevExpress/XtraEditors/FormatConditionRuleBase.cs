@@ -1,0 +1,10 @@
+// Stand-in for DevExpress DevExpress.XtraEditors.FormatConditionRuleBase, written from this project's callers.
+namespace DevExpress.XtraEditors
+{
+    /// <summary>A conditional-format rule: whether a value matches it.</summary>
+    public class FormatConditionRuleBase
+    {
+        internal virtual bool Matches(object value) { return false; }
+        internal virtual DevExpress.Utils.AppearanceObject Look { get { return null; } }
+    }
+}

@@ -1,0 +1,8 @@
+// Stand-in for DevExpress DevExpress.XtraGrid.Views.Grid.GridOptionsEditForm, written from this project's callers.
+namespace DevExpress.XtraGrid.Views.Grid
+{
+    public class GridOptionsEditForm
+    {
+        public int FormCaptionFormat { get; set; }
+    }
+}

@@ -1,0 +1,17 @@
+// Stand-in for DevExpress DevExpress.XtraGrid.Views.Grid.GridViewPrintAppearances, written from this project's callers.
+using DevExpress.Utils;
+
+namespace DevExpress.XtraGrid.Views.Grid
+{
+    /// <summary>The appearances a grid view prints with.</summary>
+    public class GridViewPrintAppearances
+    {
+        public AppearanceObject Row { get; } = new AppearanceObject();
+        public AppearanceObject EvenRow { get; } = new AppearanceObject();
+        public AppearanceObject OddRow { get; } = new AppearanceObject();
+        public AppearanceObject HeaderPanel { get; } = new AppearanceObject();
+        public AppearanceObject FooterPanel { get; } = new AppearanceObject();
+        public AppearanceObject GroupRow { get; } = new AppearanceObject();
+        public AppearanceObject Lines { get; } = new AppearanceObject();
+    }
+}
