@@ -28,5 +28,7 @@ namespace DevExpress.XtraBars
         public int EditHeight { get; set; }
 
         public event EventHandler EditValueChanged;
+        public int Width { get { return EditWidth; } set { EditWidth = value; } }
+
     }
 }

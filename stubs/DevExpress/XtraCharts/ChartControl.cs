@@ -10,5 +10,13 @@ namespace DevExpress.XtraCharts
         public object DataSource { get; set; }
         public void BeginInit() { }
         public void EndInit() { }
+        public SeriesBase SeriesTemplate { get; } = new SeriesBase();
+        public Series[] SeriesSerializable { get; set; } = new Series[0];
+        public string SeriesDataMember { get; set; }
+        public Legend Legend { get; } = new Legend();
+        public Diagram Diagram { get; set; }
+        public DevExpress.Utils.DefaultBoolean CrosshairEnabled { get; set; }
+        public void RefreshData() { Invalidate(); }
+
     }
 }

@@ -216,5 +216,26 @@ namespace DevExpress.XtraPivotGrid
             if (initializing > 0) initializing--;
             if (dataSource != null) RefreshData();
         }
+
+        public PivotGridOptionsPrint OptionsPrint { get; } = new PivotGridOptionsPrint();
+        public PivotGridOptionsChartDataSource OptionsChartDataSource { get; } = new PivotGridOptionsChartDataSource();
+        public PivotGridOptionsCustomization OptionsCustomization { get; } = new PivotGridOptionsCustomization();
+        public PivotGridOptionsSelection OptionsSelection { get; } = new PivotGridOptionsSelection();
+
+        /// <summary>Previews the shown cross-tab as printed text.</summary>
+        public void ShowPrintPreview()
+        {
+            var headers = new List<string>();
+            foreach (DataGridViewColumn c in table.Columns) headers.Add(c.HeaderText);
+            var rows = new List<object[]>();
+            foreach (DataGridViewRow r in table.Rows)
+            {
+                var cells = new object[table.Columns.Count];
+                for (int i = 0; i < cells.Length; i++) cells[i] = r.Cells[i].FormattedValue;
+                rows.Add(cells);
+            }
+            XtraPrinting.TablePrinter.Preview(Text, headers, rows);
+        }
+
     }
 }

@@ -21,5 +21,7 @@ namespace DevExpress.XtraEditors.Repository
         public object ValueChecked { get { return valueChecked; } set { valueChecked = value; Refresh(); } }
         public object ValueUnchecked { get { return valueUnchecked; } set { valueUnchecked = value; Refresh(); } }
         public object ValueGrayed { get { return valueGrayed; } set { valueGrayed = value; Refresh(); } }
+        public bool AutoWidth { get; set; }
+
     }
 }

@@ -11,6 +11,10 @@ namespace DevExpress.XtraEditors.Repository
         public RepositoryItemComboBox() { items.Changed += (s, e) => Refresh(); }
 
         public ComboBoxItemCollection Items { get { return items; } }
-        public TextEditStyles TextEditStyle { get { return textEditStyle; } set { textEditStyle = value; Refresh(); } }
+        public new TextEditStyles TextEditStyle { get { return textEditStyle; } set { textEditStyle = value; Refresh(); } }
+        public DevExpress.Utils.DefaultBoolean AllowDropDownWhenReadOnly { get; set; }
+        public int DropDownRows { get; set; } = 7;
+        public bool NullValuePromptShowForEmptyValue { get; set; }
+
     }
 }

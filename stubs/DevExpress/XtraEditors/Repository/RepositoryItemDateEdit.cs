@@ -14,5 +14,7 @@ namespace DevExpress.XtraEditors.Repository
 
         public DateTime MinValue { get { return minValue; } set { minValue = value; Refresh(); } }
         public DateTime MaxValue { get { return maxValue; } set { maxValue = value; Refresh(); } }
+        public RepositoryItemTimeEdit VistaTimeProperties { get; } = new RepositoryItemTimeEdit();
+
     }
 }

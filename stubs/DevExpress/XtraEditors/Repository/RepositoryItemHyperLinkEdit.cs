@@ -6,5 +6,7 @@ namespace DevExpress.XtraEditors.Repository
     /// <summary>A link editor kind; a grid cell edited with it raises Click when clicked.</summary>
     public class RepositoryItemHyperLinkEdit : RepositoryItemButtonEdit
     {
+        public bool SingleClick { get; set; }
+
     }
 }

@@ -27,5 +27,12 @@ namespace DevExpress.XtraGrid.Columns
         protected override void InsertItem(int index, GridColumnSortInfo item) { base.InsertItem(index, item); Changed?.Invoke(); }
         protected override void RemoveItem(int index) { base.RemoveItem(index); Changed?.Invoke(); }
         protected override void ClearItems() { base.ClearItems(); Changed?.Invoke(); }
+
+        public void AddRange(GridColumnSortInfo[] infos)
+        {
+            foreach (var i in infos) Items.Add(i);
+            Changed?.Invoke();
+        }
+
     }
 }

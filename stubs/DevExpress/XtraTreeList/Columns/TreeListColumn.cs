@@ -15,5 +15,7 @@ namespace DevExpress.XtraTreeList.Columns
         int visibleIndex = -1;
         public int Width { get; set; } = 75;
         public TreeListOptionsColumn OptionsColumn { get; } = new TreeListOptionsColumn();
+        public bool AllNodesSummary { get; set; }
+
     }
 }

@@ -4,5 +4,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     public class GridOptionsEditForm
     {
         public int FormCaptionFormat { get; set; }
+        public int EditFormColumnCount { get; set; } = 3;
+
     }
 }

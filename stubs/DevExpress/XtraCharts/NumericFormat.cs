@@ -1,0 +1,5 @@
+// Stand-in for DevExpress DevExpress.XtraCharts.NumericFormat, written from this project's callers.
+namespace DevExpress.XtraCharts
+{
+    public enum NumericFormat { General, Scientific, FixedPoint, Currency, Percent, Number }
+}
