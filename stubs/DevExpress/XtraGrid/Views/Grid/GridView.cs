@@ -154,7 +154,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public GridOptionsNavigation OptionsNavigation { get; } = new GridOptionsNavigation();
         public GridViewPrintAppearances AppearancePrint { get; } = new GridViewPrintAppearances();
         public GridFormatRuleCollection FormatRules { get; } = new GridFormatRuleCollection();
-        public Columns.GridColumnSortInfoCollection SortInfo { get; } = new Columns.GridColumnSortInfoCollection();
+        public DevExpress.XtraGrid.Columns.GridColumnSortInfoCollection SortInfo { get; } = new DevExpress.XtraGrid.Columns.GridColumnSortInfoCollection();
 
         string viewCaption = "";
         public string ViewCaption { get { return viewCaption; } set { viewCaption = value ?? ""; if (GridControl != null) GridControl.ShowParts(); } }

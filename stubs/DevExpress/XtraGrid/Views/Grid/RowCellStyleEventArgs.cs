@@ -1,9 +1,9 @@
-// Stand-in for DevExpress DevExpress.XtraGrid.Views.Base.RowCellStyleEventArgs, written from this project's callers.
+// Stand-in for DevExpress DevExpress.XtraGrid.Views.Grid.RowCellStyleEventArgs, written from this project's callers.
 using System;
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Columns;
 
-namespace DevExpress.XtraGrid.Views.Base
+namespace DevExpress.XtraGrid.Views.Grid
 {
     /// <summary>Lets a handler colour one cell through Appearance.</summary>
     public class RowCellStyleEventArgs : EventArgs
