@@ -23,13 +23,26 @@ namespace DevExpress.XtraEditors
         public RepositoryItem Properties { get { return properties; } }
 
         public event EventHandler EditValueChanged;
+        public event DevExpress.XtraEditors.Controls.ConvertEditValueEventHandler FormatEditValue;
+
+        public event DevExpress.XtraEditors.Controls.ChangingEventHandler EditValueChanging;
+
+        /// <summary>Asks EditValueChanging handlers; false when one cancels.</summary>
+        protected bool Allow(ref object value)
+        {
+            if (EditValueChanging == null) return true;
+            var e = new DevExpress.XtraEditors.Controls.ChangingEventArgs(editValue, value);
+            EditValueChanging(this, e);
+            value = e.NewValue;
+            return !e.Cancel;
+        }
 
         public virtual object EditValue
         {
             get { return editValue; }
             set
             {
-                if (Equals(editValue, value)) return;
+                if (Equals(editValue, value) || !Allow(ref value)) return;
                 editValue = value;
                 ShowValue();
                 OnEditValueChanged();
@@ -40,6 +53,7 @@ namespace DevExpress.XtraEditors
         protected void SetValueFromUser(object value)
         {
             if (showing || Equals(editValue, value)) return;
+            if (!Allow(ref value)) { ShowValue(); return; }
             editValue = value;
             IsModified = true;
             OnEditValueChanged();
@@ -73,6 +87,12 @@ namespace DevExpress.XtraEditors
         /// <summary>The text the editor shows for its value.</summary>
         protected virtual string DisplayText(object value)
         {
+            if (FormatEditValue != null)
+            {
+                var e = new DevExpress.XtraEditors.Controls.ConvertEditValueEventArgs(value);
+                FormatEditValue(this, e);
+                if (e.Handled) return Convert.ToString(e.Value);
+            }
             return value == null || value is DBNull ? "" : Convert.ToString(value);
         }
 

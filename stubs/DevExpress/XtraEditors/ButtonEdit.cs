@@ -20,6 +20,7 @@ namespace DevExpress.XtraEditors
         public new RepositoryItemButtonEdit Properties { get { return (RepositoryItemButtonEdit)base.Properties; } }
 
         public event ButtonPressedEventHandler ButtonClick;
+        public event ButtonPressedEventHandler ButtonPressed;
 
         /// <summary>Whether the buttons are drawn as WinForms buttons (not for editors whose hosted control has its own).</summary>
         protected virtual bool ShowsButtons { get { return true; } }
@@ -58,6 +59,7 @@ namespace DevExpress.XtraEditors
         public void PerformClick(EditorButton button)
         {
             var e = new ButtonPressedEventArgs(button);
+            ButtonPressed?.Invoke(this, e);
             ButtonClick?.Invoke(this, e);
             Properties.RaiseButtonClick(this, e);
         }

@@ -28,6 +28,7 @@ namespace DevExpress.XtraEditors
                 SetValueFromUser(entry == null ? null : entry.Key);
             };
             combo.DropDown += (s, e) => Fill();
+            combo.DropDownClosed += (s, e) => Closed?.Invoke(this, new DevExpress.XtraEditors.Controls.ClosedEventArgs(PopupCloseMode.Normal));
             Host(combo);
         }
 
@@ -104,6 +105,8 @@ namespace DevExpress.XtraEditors
             get { return combo.SelectedIndex; }
             set { if (combo.Items.Count == 0) Fill(); EditValue = value >= 0 && value < combo.Items.Count ? ((Entry)combo.Items[value]).Key : null; }
         }
+
+        public event DevExpress.XtraEditors.Controls.ClosedEventHandler Closed;
 
         public void ShowPopup() { combo.DroppedDown = true; }
         public void ClosePopup() { combo.DroppedDown = false; }

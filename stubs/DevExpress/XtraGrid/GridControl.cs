@@ -65,7 +65,17 @@ namespace DevExpress.XtraGrid
             Controls.Add(caption);
             Controls.Add(footer);
             findBox.TextChanged += (s, e) => Find(findBox.Text);
-            table.DataBindingComplete += (s, e) => ShowParts();
+            table.DataBindingComplete += (s, e) => { ShowParts(); var v = mainView as ColumnView; if (v != null) v.ApplyRowFilter(); };
+            table.CellMouseClick += (s, e) => { var v = mainView as GridView; if (v != null && e.RowIndex >= 0) v.RaiseRowClick(e, e.RowIndex); };
+            table.CellValidating += (s, e) =>
+            {
+                var v = mainView as ColumnView;
+                if (v == null || !table.IsCurrentCellInEditMode) return;
+                var args = new DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventArgs(e.FormattedValue);
+                v.RaiseValidatingEditor(args);
+                if (!args.Valid) { e.Cancel = true; table.Rows[e.RowIndex].ErrorText = args.ErrorText; }
+                else table.Rows[e.RowIndex].ErrorText = "";
+            };
             Size = new System.Drawing.Size(400, 200);
         }
 

@@ -14,7 +14,19 @@ namespace DevExpress.XtraTab
         public XtraTabControl()
         {
             pages = new XtraTabPageCollection(this);
-            SelectedIndexChanged += (s, e) => { if (!showing) SelectedPageChanged?.Invoke(this, EventArgs.Empty); };
+            Selecting += (s, e) =>
+            {
+                if (showing || SelectedPageChanging == null) return;
+                var args = new TabPageChangingEventArgs(SelectedTabPage, e.TabPage as XtraTabPage);
+                SelectedPageChanging(this, args);
+                e.Cancel = args.Cancel;
+            };
+            SelectedIndexChanged += (s, e) =>
+            {
+                var now = SelectedTabPage;
+                if (!showing) SelectedPageChanged?.Invoke(this, new TabPageChangedEventArgs(last, now));
+                last = now;
+            };
         }
 
         public new XtraTabPageCollection TabPages { get { return pages; } }
@@ -31,7 +43,10 @@ namespace DevExpress.XtraTab
             set { if (value >= 0 && value < pages.Count) SelectedTabPage = pages[value]; }
         }
 
-        public event EventHandler SelectedPageChanged;
+        XtraTabPage last;
+
+        public event TabPageChangedEventHandler SelectedPageChanged;
+        public event TabPageChangingEventHandler SelectedPageChanging;
 
         internal void ShowPages()
         {

@@ -15,8 +15,9 @@ namespace DevExpress.XtraEditors.Repository
         public EditorButtonCollection Buttons { get { return buttons; } }
 
         public event ButtonPressedEventHandler ButtonClick;
+        public event ButtonPressedEventHandler ButtonPressed;
 
-        internal void RaiseButtonClick(object sender, ButtonPressedEventArgs e) { ButtonClick?.Invoke(sender, e); }
+        internal void RaiseButtonClick(object sender, ButtonPressedEventArgs e) { ButtonPressed?.Invoke(sender, e); ButtonClick?.Invoke(sender, e); }
 
         public DevExpress.XtraEditors.Controls.TextEditStyles TextEditStyle { get; set; }
 

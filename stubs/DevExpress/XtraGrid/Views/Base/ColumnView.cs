@@ -380,7 +380,7 @@ namespace DevExpress.XtraGrid.Views.Base
             int prev = lastFocused;
             lastFocused = now;
             FocusedRowChanged?.Invoke(this, new FocusedRowChangedEventArgs(prev, now));
-            FocusedRowObjectChanged?.Invoke(this, EventArgs.Empty);
+            FocusedRowObjectChanged?.Invoke(this, new FocusedRowObjectChangedEventArgs(now, GetRow(now)));
         }
 
         public int[] GetSelectedRows()
@@ -499,6 +499,22 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public void ClearColumnsFilter() { ActiveFilterString = ""; }
 
+        /// <summary>Hides the rows that CustomRowFilter handlers reject.</summary>
+        internal void ApplyRowFilter()
+        {
+            var t = Table;
+            if (t == null || CustomRowFilter == null) return;
+            var cm = t.BindingContext[t.DataSource] as CurrencyManager;
+            if (cm != null) cm.SuspendBinding();
+            for (int i = 0; i < t.RowCount && i < source.Count; i++)
+            {
+                var e = new RowFilterEventArgs(GetDataSourceRowIndex(i), true);
+                CustomRowFilter(this, e);
+                if (e.Handled && t.Rows[i].Visible != e.Visible) t.Rows[i].Visible = e.Visible;
+            }
+            if (cm != null) cm.ResumeBinding();
+        }
+
         public event Data.SelectionChangedEventHandler SelectionChanged;
 
         List<int> lastSelection = new List<int>();
@@ -518,7 +534,14 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public event FocusedRowChangedEventHandler FocusedRowChanged;
         public event EventHandler Layout;
-        public event EventHandler FocusedRowObjectChanged;
+        public event FocusedRowObjectChangedEventHandler FocusedRowObjectChanged;
+        public event RowFilterEventHandler CustomRowFilter;
+        public event PrintInitializeEventHandler PrintInitialize;
+        public event BeforePrintRowEventHandler BeforePrintRow;
+        public event DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventHandler ValidatingEditor;
+        public event DevExpress.Data.CustomSummaryEventHandler CustomSummaryCalculate;
+
+        internal void RaiseValidatingEditor(DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventArgs e) { ValidatingEditor?.Invoke(this, e); }
         public event CellValueChangedEventHandler CellValueChanged;
         public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;
         public event CustomColumnDataEventHandler CustomUnboundColumnData;

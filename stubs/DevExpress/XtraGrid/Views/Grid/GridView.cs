@@ -97,6 +97,12 @@ namespace DevExpress.XtraGrid.Views.Grid
             }
             if (RowStyle != null) RowStyle(this, new RowStyleEventArgs(e.RowIndex, look));
             if (RowCellStyle != null) RowCellStyle(this, new RowCellStyleEventArgs(e.RowIndex, column, value, look));
+            if (CustomDrawCell != null)
+            {
+                var draw = new RowCellCustomDrawEventArgs(e.RowIndex, column, value, e.Value as string, look);
+                CustomDrawCell(this, draw);
+                if (!(t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn) && !(t.Columns[e.ColumnIndex] is DataGridViewImageColumn)) e.Value = draw.DisplayText;
+            }
             look.ApplyTo(e.CellStyle);
             if (!look.BackColor.IsEmpty && look.BackColor.A == 255) e.CellStyle.SelectionBackColor = ControlPaint.Dark(look.BackColor, 0.1f);
         }
@@ -146,6 +152,11 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void ExportToXls(string filePath, XtraPrinting.XlsExportOptions options) { Export.TableWriter.Write(this, filePath, "xls"); }
 
         public event RowStyleEventHandler RowStyle;
+        public event RowCellCustomDrawEventHandler CustomDrawCell;
+        public event RowClickEventHandler RowClick;
+        public event CustomMasterRowEventHandler MasterRowExpanded;
+
+        internal void RaiseRowClick(MouseEventArgs e, int rowHandle) { RowClick?.Invoke(this, new RowClickEventArgs(e, rowHandle)); }
         public event RowCellStyleEventHandler RowCellStyle;
 
         public GridOptionsCustomization OptionsCustomization { get; } = new GridOptionsCustomization();

@@ -1,0 +1,11 @@
+// Stand-in for DevExpress DevExpress.XtraEditors.Controls.ClosedEventArgs, written from this project's callers.
+using System;
+
+namespace DevExpress.XtraEditors.Controls
+{
+    public class ClosedEventArgs : EventArgs
+    {
+        public ClosedEventArgs(PopupCloseMode closeMode) { CloseMode = closeMode; }
+        public PopupCloseMode CloseMode { get; private set; }
+    }
+}
