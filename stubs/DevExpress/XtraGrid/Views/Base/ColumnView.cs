@@ -62,6 +62,7 @@ namespace DevExpress.XtraGrid.Views.Base
             }
             finally { binding = false; }
             BuildColumns();
+            grid.ShowParts();
         }
 
         /// <summary>Whether a grid with no columns makes them from the data's fields.</summary>
@@ -474,6 +475,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             source.ResetBindings(false);
             if (Table != null) Table.Invalidate();
+            if (GridControl != null) GridControl.ShowParts();
         }
 
         public void RefreshRow(int rowHandle)
