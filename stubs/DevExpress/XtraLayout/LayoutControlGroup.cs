@@ -19,7 +19,10 @@ namespace DevExpress.XtraLayout
         /// <summary>Set on the root group of a LayoutControl.</summary>
         internal LayoutControl RootOwner { get; set; }
 
-        internal override LayoutControl Owner { get { return RootOwner ?? base.Owner; } }
+        /// <summary>Set on a group that is a tab of a TabbedControlGroup.</summary>
+        internal TabbedControlGroup TabOwner { get; set; }
+
+        internal override LayoutControl Owner { get { return RootOwner ?? (TabOwner != null ? TabOwner.Owner : base.Owner); } }
 
         public LayoutGroupItemCollection Items { get { return items; } }
 

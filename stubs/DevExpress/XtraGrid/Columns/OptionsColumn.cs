@@ -13,5 +13,7 @@ namespace DevExpress.XtraGrid.Columns
         public bool AllowSort { get; set; } = true;
         public bool FixedWidth { get; set; }
         public bool AllowShowHide { get; set; } = true;
+        public bool ShowCaption { get; set; } = true;
+
     }
 }

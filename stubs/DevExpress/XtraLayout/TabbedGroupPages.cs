@@ -1,0 +1,25 @@
+// Stand-in for DevExpress the TabPages of DevExpress.XtraLayout.TabbedControlGroup, written from this project's callers.
+using System.Collections.ObjectModel;
+
+namespace DevExpress.XtraLayout
+{
+    public class TabbedGroupPages : Collection<LayoutControlGroup>
+    {
+        readonly TabbedControlGroup owner;
+        internal TabbedGroupPages(TabbedControlGroup owner) { this.owner = owner; }
+
+        public void AddRange(LayoutControlGroup[] groups)
+        {
+            foreach (var g in groups) Add(g);
+        }
+
+        public LayoutControlGroup Add() { var g = new LayoutControlGroup(); Add(g); return g; }
+
+        protected override void InsertItem(int index, LayoutControlGroup item)
+        {
+            base.InsertItem(index, item);
+            item.TabOwner = owner;
+            owner.Relayout();
+        }
+    }
+}

@@ -1,0 +1,23 @@
+// Stand-in for DevExpress DevExpress.XtraWizard.BaseWizardPage, written from this project's callers.
+using System.Windows.Forms;
+
+namespace DevExpress.XtraWizard
+{
+    /// <summary>A page of a WizardControl: a panel with a title (Text) and a description.</summary>
+    public class BaseWizardPage : Panel
+    {
+        public string DescriptionText { get; set; }
+
+        public event WizardPageValidatingEventHandler PageValidating;
+
+        /// <summary>Asks the PageValidating handlers whether the wizard may leave this page.</summary>
+        internal bool Validate(Direction direction)
+        {
+            if (PageValidating == null) return true;
+            var e = new WizardPageValidatingEventArgs(direction);
+            PageValidating(this, e);
+            if (!e.Valid && !string.IsNullOrEmpty(e.ErrorText)) MessageBox.Show(e.ErrorText, Text);
+            return e.Valid;
+        }
+    }
+}
