@@ -15,5 +15,7 @@ namespace DevExpress.XtraBars
         public int ImageIndex { get { return imageIndex; } set { imageIndex = value; Changed?.Invoke(); } }
         public int LargeImageIndex { get { return largeImageIndex; } set { largeImageIndex = value; Changed?.Invoke(); } }
         public bool AllowGlyphSkinning { get; set; }
+        public DevExpress.Utils.Svg.SvgImage SvgImage { get; set; }
+
     }
 }

@@ -85,5 +85,8 @@ namespace DevExpress.XtraEditors
             set { superTip = value; ToolTip = value == null ? null : value.ToString(); }
         }
 
+
+        public ToolTipController ToolTipController { get; set; }
+
     }
 }

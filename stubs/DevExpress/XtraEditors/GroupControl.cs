@@ -19,5 +19,7 @@ namespace DevExpress.XtraEditors
         public AppearanceObject Appearance { get { return appearance; } }
         public AppearanceObject AppearanceCaption { get { return appearanceCaption; } }
         public Controls.BorderStyles BorderStyle { get; set; }
+        public ToolTipController ToolTipController { get; set; }
+
     }
 }

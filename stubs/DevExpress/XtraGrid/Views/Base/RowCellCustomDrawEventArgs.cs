@@ -13,5 +13,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public string DisplayText { get; set; }
         public DevExpress.Utils.AppearanceObject Appearance { get; private set; }
         public bool Handled { get; set; }
+        public DevExpress.XtraGrid.Views.Grid.ViewInfo.GridCellInfo Cell { get { return cell ?? (cell = new DevExpress.XtraGrid.Views.Grid.ViewInfo.GridCellInfo(RowHandle, Column)); } }
+        DevExpress.XtraGrid.Views.Grid.ViewInfo.GridCellInfo cell;
     }
 }

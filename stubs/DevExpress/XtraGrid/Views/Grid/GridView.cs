@@ -195,5 +195,17 @@ namespace DevExpress.XtraGrid.Views.Grid
             catch (Exception ex) when (ex is ArgumentException || ex is NotSupportedException || ex is IndexOutOfRangeException) { }
         }
 
+
+        /// <summary>The rows now on screen.</summary>
+        public ViewInfo.GridViewInfo GetViewInfo()
+        {
+            var info = new ViewInfo.GridViewInfo();
+            var t = Table;
+            if (t == null) return info;
+            for (int i = 0; i < t.RowCount; i++)
+                if (t.Rows[i].Displayed) info.RowsInfo.Add(new ViewInfo.GridRowInfo(i, t.GetRowDisplayRectangle(i, false)));
+            return info;
+        }
+
     }
 }
