@@ -5,6 +5,9 @@ namespace DevExpress.XtraEditors
     public class FormatConditionRuleBase
     {
         internal virtual bool Matches(object value) { return false; }
+
+        /// <summary>Whether the rule holds for a cell's value in a data row (a DataRowView, DataRow or object).</summary>
+        internal virtual bool Matches(object value, object row) { return Matches(value); }
         internal virtual DevExpress.Utils.AppearanceObject Look { get { return null; } }
     }
 }

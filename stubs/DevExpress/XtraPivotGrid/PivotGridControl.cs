@@ -58,6 +58,21 @@ namespace DevExpress.XtraPivotGrid
         public event PivotCellEventHandler CellDoubleClick;
         public event PivotCellEventHandler CellClick;
         public event EventHandler FocusedCellChanged;
+        public event PivotFieldDisplayTextEventHandler FieldValueDisplayText;
+        public event PivotCustomAppearanceEventHandler CustomAppearance;
+
+        public PivotGridGroupCollection Groups { get; } = new PivotGridGroupCollection();
+        public PivotGridOptionsOLAP OptionsOLAP { get; } = new PivotGridOptionsOLAP();
+        public PivotGridFormatRuleCollection FormatRules { get; } = new PivotGridFormatRuleCollection();
+
+        string ValueText(PivotGridField f, object value, bool isColumn)
+        {
+            string text = f.ValueFormat.GetDisplayText(value);
+            if (FieldValueDisplayText == null) return text;
+            var e = new PivotFieldDisplayTextEventArgs(f, value, text, isColumn);
+            FieldValueDisplayText(this, e);
+            return e.DisplayText;
+        }
 
         public void ExpandAll() { }
         public void CollapseAll() { }
@@ -142,7 +157,7 @@ namespace DevExpress.XtraPivotGrid
             foreach (var g in colGroups)
                 foreach (var d in dataFields)
                 {
-                    string head = colFields.Count == 0 ? d.Caption : string.Join(" | ", colFields.Select(f => f.ValueFormat.GetDisplayText(XtraEditors.ListSource.Field(g[0], f.FieldName))));
+                    string head = colFields.Count == 0 ? d.Caption : string.Join(" | ", colFields.Select(f => ValueText(f, XtraEditors.ListSource.Field(g[0], f.FieldName), true)));
                     if (colFields.Count > 0 && dataFields.Count > 1) head += " - " + d.Caption;
                     table.Columns.Add("c" + table.Columns.Count, head);
                     colDefs.Add(Tuple.Create(g, d, false));
@@ -162,7 +177,7 @@ namespace DevExpress.XtraPivotGrid
                 var rowRecords = totalRow ? records : rowGroups[r];
                 var values = new object[table.Columns.Count];
                 for (int i = 0; i < rowFields.Count; i++)
-                    values[i] = totalRow ? (i == 0 ? "Grand Total" : "") : rowFields[i].ValueFormat.GetDisplayText(XtraEditors.ListSource.Field(rowRecords[0], rowFields[i].FieldName));
+                    values[i] = totalRow ? (i == 0 ? "Grand Total" : "") : ValueText(rowFields[i], XtraEditors.ListSource.Field(rowRecords[0], rowFields[i].FieldName), false);
                 for (int c = 0; c < colDefs.Count; c++)
                 {
                     var inCell = colDefs[c].Item3 ? rowRecords : rowRecords.Intersect(colDefs[c].Item1).ToList();
@@ -201,12 +216,15 @@ namespace DevExpress.XtraPivotGrid
             e.Value = text;
             e.FormattingApplied = true;
             e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleRight;
-            if (CustomDrawCell != null)
-            {
-                var look = new AppearanceObject();
-                CustomDrawCell(this, new PivotCustomDrawCellEventArgs(cell, look));
-                look.ApplyTo(e.CellStyle);
-            }
+            var look = new AppearanceObject();
+            foreach (var rule in FormatRules)
+                if (rule.Rule != null && (rule.Measure == null || rule.Measure == cell.DataField)
+                    && (cell.Total ? rule.Settings.ApplyToTotalCell || rule.Settings.ApplyToGrandTotalCell : rule.Settings.ApplyToCell)
+                    && rule.Rule.Matches(cell.Value, cell.Records != null && cell.Records.Count > 0 ? cell.Records[0] : null))
+                    look.Assign(rule.Rule.Look);
+            if (CustomAppearance != null) CustomAppearance(this, new PivotCustomAppearanceEventArgs(cell, look));
+            if (CustomDrawCell != null) CustomDrawCell(this, new PivotCustomDrawCellEventArgs(cell, look));
+            look.ApplyTo(e.CellStyle);
         }
 
         public void BeginInit() { initializing++; }

@@ -93,7 +93,7 @@ namespace DevExpress.XtraGrid.Views.Grid
                 if (!rule.Enabled || rule.Rule == null) continue;
                 var tested = rule.Column ?? column;
                 bool here = rule.ApplyToRow || (rule.ColumnApplyTo ?? tested) == column;
-                if (here && rule.Rule.Matches(GetRowCellValue(e.RowIndex, tested))) look.Assign(rule.Rule.Look);
+                if (here && rule.Rule.Matches(GetRowCellValue(e.RowIndex, tested), GetRow(e.RowIndex))) look.Assign(rule.Rule.Look);
             }
             if (RowStyle != null) RowStyle(this, new RowStyleEventArgs(e.RowIndex, look));
             if (RowCellStyle != null) RowCellStyle(this, new RowCellStyleEventArgs(e.RowIndex, column, value, look));
