@@ -6,7 +6,6 @@ namespace DevExpress.Dashboard.Data { internal static class UsedNamespaceMarker 
 namespace DevExpress.Dashboard.Win.Native { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Data.Entity { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Data.Filtering { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.Data.PivotGrid { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.DataAccess.ConnectionParameters { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Dialogs.Core.View { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Export.Implementation { internal static class UsedNamespaceMarker { } }
@@ -23,7 +22,6 @@ namespace DevExpress.UserSkins { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Utils.Extensions { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Utils.Frames { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Utils.Menu { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.Utils.Svg { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Utils.ViewInfo { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Utils.Win { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Xpo { internal static class UsedNamespaceMarker { } }
@@ -36,7 +34,6 @@ namespace DevExpress.XtraEditors.Base { internal static class UsedNamespaceMarke
 namespace DevExpress.XtraEditors.ButtonPanel { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraEditors.DXErrorProvider { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraEditors.Popup { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraEditors.ViewInfo { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraExport { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraExport.Implementation { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraGrid.Blending { internal static class UsedNamespaceMarker { } }
@@ -52,8 +49,6 @@ namespace DevExpress.XtraGrid.Skins { internal static class UsedNamespaceMarker 
 namespace DevExpress.XtraGrid.Views.Card { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraGrid.Views.Columns { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraGrid.Views.Grid.Drawing { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraGrid.Views.Grid.ViewInfo { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraGrid.Views.Tile { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraLayout.Customization { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraPdfViewer { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraPivotGrid.ConditionalFormatting { internal static class UsedNamespaceMarker { } }
@@ -63,9 +58,7 @@ namespace DevExpress.XtraPivotGrid.Localization { internal static class UsedName
 namespace DevExpress.XtraPivotGrid.Printing { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraPrinting.Caching { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraPrinting.Export { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraReports { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraReports.Parameters { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraReports.UI { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraRichEdit { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraRichEdit.API.Native { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraRichEdit.Export { internal static class UsedNamespaceMarker { } }
@@ -78,9 +71,6 @@ namespace DevExpress.XtraScheduler.Xml { internal static class UsedNamespaceMark
 namespace DevExpress.XtraSpreadsheet.Import.OpenXml { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraTab.ViewInfo { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraTreeList.Nodes.Operations { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraVerticalGrid { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraVerticalGrid.Events { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraVerticalGrid.Rows { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraVerticalGrid.ViewInfo { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraVerticalGrid.Views.Base { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraWizard { internal static class UsedNamespaceMarker { } }
