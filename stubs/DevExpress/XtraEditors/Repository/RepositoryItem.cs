@@ -35,8 +35,14 @@ namespace DevExpress.XtraEditors.Repository
         public bool AutoHeight { get; set; } = true;
 
         public string Name { get; set; }
+        public DevExpress.XtraEditors.Controls.EditValueChangedFiringMode EditValueChangedFiringMode { get; set; }
 
         public event EventHandler EditValueChanged;
+
+        /// <summary>Raised when the editor, or a grid cell edited with this kind, is clicked.</summary>
+        public event EventHandler Click;
+
+        internal void RaiseClick(object sender) { Click?.Invoke(sender, EventArgs.Empty); }
 
         internal void RaiseEditValueChanged(object sender) { EditValueChanged?.Invoke(sender, EventArgs.Empty); }
 

@@ -21,7 +21,9 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         public GridView()
         {
-            optionsView.Changed = optionsBehavior.Changed = optionsSelection.Changed = appearance.Changed = () => { if (Table != null) ConfigureTable(Table); };
+            optionsView.Changed = optionsBehavior.Changed = optionsSelection.Changed = appearance.Changed = OptionsCustomization.Changed = () => { if (Table != null) ConfigureTable(Table); };
+            OptionsFind.Changed = () => { if (GridControl != null && OptionsFind.AlwaysVisible) GridControl.FindPanelVisible = true; };
+            SortInfo.Changed = ApplySort;
         }
 
         public GridView(GridControl ownerGrid) : this() { GridControl = ownerGrid; }
@@ -30,9 +32,11 @@ namespace DevExpress.XtraGrid.Views.Grid
         public GridOptionsBehavior OptionsBehavior { get { return optionsBehavior; } }
         public GridOptionsSelection OptionsSelection { get { return optionsSelection; } }
         public GridOptionsPrint OptionsPrint { get { return optionsPrint; } }
+        public GridOptionsMenu OptionsMenu { get; } = new GridOptionsMenu();
         public GridViewAppearances Appearance { get { return appearance; } }
 
         public XtraEditors.Controls.BorderStyles BorderStyle { get; set; }
+        public GridGroupSummaryItemCollection GroupSummary { get; } = new GridGroupSummaryItemCollection();
 
         internal override bool AutoPopulate { get { return optionsBehavior.AutoPopulateColumns; } }
 
@@ -42,7 +46,11 @@ namespace DevExpress.XtraGrid.Views.Grid
             t.AllowUserToAddRows = false;
             t.AllowUserToDeleteRows = false;
             t.MultiSelect = optionsSelection.MultiSelect;
-            t.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
+            t.SelectionMode = optionsSelection.MultiSelectMode == GridMultiSelectMode.CellSelect ? DataGridViewSelectionMode.CellSelect : DataGridViewSelectionMode.FullRowSelect;
+            t.AllowUserToResizeColumns = OptionsCustomization.AllowColumnResizing;
+            t.AllowUserToOrderColumns = OptionsCustomization.AllowColumnMoving;
+            if (!OptionsCustomization.AllowSort) foreach (DataGridViewColumn c in t.Columns) c.SortMode = DataGridViewColumnSortMode.NotSortable;
+            if (GridControl != null) GridControl.ShowParts();
             t.RowHeadersVisible = optionsView.ShowIndicator;
             t.ColumnHeadersVisible = optionsView.ShowColumnHeaders;
             t.AutoSizeColumnsMode = optionsView.ColumnAutoWidth ? DataGridViewAutoSizeColumnsMode.Fill : DataGridViewAutoSizeColumnsMode.None;
@@ -61,17 +69,42 @@ namespace DevExpress.XtraGrid.Views.Grid
             var column = t.Columns[e.ColumnIndex].Tag as GridColumn;
             if (column == null) return;
             object value = GetRowCellValue(e.RowIndex, column);
-            if (!(t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn))
+            if (t.Columns[e.ColumnIndex] is DataGridViewImageColumn)
+            {
+                var bytes = value as byte[];
+                if (bytes != null)
+                {
+                    try { e.Value = Image.FromStream(new System.IO.MemoryStream(bytes)); } catch (ArgumentException) { e.Value = null; }
+                    e.FormattingApplied = true;
+                }
+            }
+            else if (t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn)
+            {
+                if (column.Unbound) { e.Value = value; e.FormattingApplied = true; }
+            }
+            else
             {
                 e.Value = DisplayTextOf(e.RowIndex, column, value);
                 e.FormattingApplied = true;
             }
-            if (RowStyle == null && RowCellStyle == null) return;
             var look = new AppearanceObject();
+            foreach (var rule in FormatRules)
+            {
+                if (!rule.Enabled || rule.Rule == null) continue;
+                var tested = rule.Column ?? column;
+                bool here = rule.ApplyToRow || (rule.ColumnApplyTo ?? tested) == column;
+                if (here && rule.Rule.Matches(GetRowCellValue(e.RowIndex, tested), GetRow(e.RowIndex))) look.Assign(rule.Rule.Look);
+            }
             if (RowStyle != null) RowStyle(this, new RowStyleEventArgs(e.RowIndex, look));
             if (RowCellStyle != null) RowCellStyle(this, new RowCellStyleEventArgs(e.RowIndex, column, value, look));
+            if (CustomDrawCell != null)
+            {
+                var draw = new RowCellCustomDrawEventArgs(e.RowIndex, column, value, e.Value as string, look);
+                CustomDrawCell(this, draw);
+                if (!(t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn) && !(t.Columns[e.ColumnIndex] is DataGridViewImageColumn)) e.Value = draw.DisplayText;
+            }
             look.ApplyTo(e.CellStyle);
-            if (!look.BackColor.IsEmpty) e.CellStyle.SelectionBackColor = ControlPaint.Dark(look.BackColor, 0.1f);
+            if (!look.BackColor.IsEmpty && look.BackColor.A == 255) e.CellStyle.SelectionBackColor = ControlPaint.Dark(look.BackColor, 0.1f);
         }
 
         internal void BestFitColumn(GridColumn column)
@@ -119,6 +152,60 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void ExportToXls(string filePath, XtraPrinting.XlsExportOptions options) { Export.TableWriter.Write(this, filePath, "xls"); }
 
         public event RowStyleEventHandler RowStyle;
+        public event RowCellCustomDrawEventHandler CustomDrawCell;
+        public event RowClickEventHandler RowClick;
+        public event CustomMasterRowEventHandler MasterRowExpanded;
+
+        internal void RaiseRowClick(MouseEventArgs e, int rowHandle) { RowClick?.Invoke(this, new RowClickEventArgs(e, rowHandle)); }
         public event RowCellStyleEventHandler RowCellStyle;
+
+        public GridOptionsCustomization OptionsCustomization { get; } = new GridOptionsCustomization();
+        public Base.ColumnViewOptionsFind OptionsFind { get; } = new Base.ColumnViewOptionsFind();
+        public GridOptionsEditForm OptionsEditForm { get; } = new GridOptionsEditForm();
+        public GridOptionsNavigation OptionsNavigation { get; } = new GridOptionsNavigation();
+        public GridViewPrintAppearances AppearancePrint { get; } = new GridViewPrintAppearances();
+        public GridFormatRuleCollection FormatRules { get; } = new GridFormatRuleCollection();
+        public DevExpress.XtraGrid.Columns.GridColumnSortInfoCollection SortInfo { get; } = new DevExpress.XtraGrid.Columns.GridColumnSortInfoCollection();
+
+        string viewCaption = "";
+        public string ViewCaption { get { return viewCaption; } set { viewCaption = value ?? ""; if (GridControl != null) GridControl.ShowParts(); } }
+        public string PreviewFieldName { get; set; }
+        public string NewItemRowText { get; set; }
+        public Rectangle CustomizationFormBounds { get; set; }
+
+        /// <summary>Rows are not grouped in the stand-in, so there are no groups to expand or count.</summary>
+        public int GroupCount { get { return 0; } }
+        public void ExpandAllGroups() { }
+        public void CollapseAllGroups() { }
+
+        public bool IsFindPanelVisible { get { return GridControl != null && GridControl.FindPanelVisible; } }
+
+        public void ShowFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = true; }
+
+        public void HideFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = false; }
+
+        /// <summary>Sorts the shown rows by SortInfo (a DataView sort expression for tables).</summary>
+        void ApplySort()
+        {
+            var parts = new List<string>();
+            foreach (var s in SortInfo)
+                if (s.Column != null && !string.IsNullOrEmpty(s.Column.FieldName) && s.SortOrder != DevExpress.Data.ColumnSortOrder.None)
+                    parts.Add("[" + s.Column.FieldName + "]" + (s.SortOrder == DevExpress.Data.ColumnSortOrder.Descending ? " DESC" : ""));
+            try { Source.Sort = parts.Count == 0 ? null : string.Join(", ", parts); }
+            catch (Exception ex) when (ex is ArgumentException || ex is NotSupportedException || ex is IndexOutOfRangeException) { }
+        }
+
+
+        /// <summary>The rows now on screen.</summary>
+        public ViewInfo.GridViewInfo GetViewInfo()
+        {
+            var info = new ViewInfo.GridViewInfo();
+            var t = Table;
+            if (t == null) return info;
+            for (int i = 0; i < t.RowCount; i++)
+                if (t.Rows[i].Displayed) info.RowsInfo.Add(new ViewInfo.GridRowInfo(i, t.GetRowDisplayRectangle(i, false)));
+            return info;
+        }
+
     }
 }
