@@ -1,5 +1,6 @@
 Imports LORVAVEX.EVRERA
 Imports LORVAVEX.EVRERA.GLOBAL
+Namespace eBOOK.DataLayer.InternalBooks
 
 Public Class CLS_TipoMovimientosDAL
     Public Const BookName As String = "eTipoMovimiento"
@@ -21,3 +22,4 @@ Public Class CLS_TipoMovimientosDAL
         End Try
     End Function
 End Class
+End Namespace

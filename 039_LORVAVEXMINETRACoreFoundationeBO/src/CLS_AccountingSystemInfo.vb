@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Setup of one accounting system. Its column names live in CLS_DataBaseFields, not in a
 ''' FieldName class as in the other entities.
@@ -233,3 +234,4 @@ Public Class CLS_AccountingSystemInfo
 
 
 End Class
+End Namespace

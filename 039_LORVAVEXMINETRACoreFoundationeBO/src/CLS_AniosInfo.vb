@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Holds only column names. No properties for a year are defined in this class.
 ''' </summary>
@@ -8,3 +9,4 @@ Public Class CLS_AniosInfo
         Public Const DescripcionAnio As String = "DescripcionAnio"
     End Class
 End Class
+End Namespace

@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 #Region " CATEGORIAS"
 
 
@@ -196,3 +197,4 @@ Public Class CLS_ResultadoProceso_Info
 
     End Class
 End Class
+End Namespace

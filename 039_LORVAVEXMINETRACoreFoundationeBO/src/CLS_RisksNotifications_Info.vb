@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Propiedades de la clase CLS_RisksNotifications
 ''' </summary>
@@ -82,3 +83,4 @@ Public Class CLS_RisksNotifications_Info
 
     End Class
 End Class
+End Namespace

@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Propiedades de la clase CLS_RisksPermits
 ''' </summary>
@@ -44,3 +45,4 @@ Public Class CLS_RisksPermits_Info
 
     End Class
 End Class
+End Namespace

@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Propiedades de la clase CLS_Risks
 ''' </summary>
@@ -77,3 +78,4 @@ Public Class CLS_Risks_Info
 
     End Class
 End Class
+End Namespace

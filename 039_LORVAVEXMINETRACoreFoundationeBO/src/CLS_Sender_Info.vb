@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Propiedades de la clase CLS_Sender
 ''' </summary>
@@ -35,3 +36,4 @@ Public Class CLS_Sender_Info
 
     End Class
 End Class
+End Namespace

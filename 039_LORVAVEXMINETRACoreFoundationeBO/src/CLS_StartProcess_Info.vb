@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' There is no column-name class here. IsNew is False unless it is set.
 ''' </summary>
@@ -9,3 +10,4 @@ Public Class CLS_StartProcess_Info
 #End Region
 
 End Class
+End Namespace

@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Column names are in FieldNames (plural) here, not FieldName as in the risk classes. Clave
 ''' and Descripcion are Nothing until assigned.
@@ -45,3 +46,4 @@ Public Class CLS_TipoMovimientosInfo
     End Class
 
 End Class
+End Namespace

@@ -73,21 +73,21 @@ Namespace eBook.EntityObjects
         Public Property CalculationOrder As Integer Implements iField.CalculationOrder
         Public Property [ReadOnly] As Boolean Implements iField.[ReadOnly]
         Public Property Definitive As Boolean Implements iField.Definitive
-        Public Property FieldName As String = String.Empty Implements iField.FieldName
+        Public Property FieldName As String = String.Empty
         Public Property Documentation As String = String.Empty Implements iField.Documentation
         Public Property SpecialValidation As String = String.Empty Implements iField.SpecialValidation
         Public Property SpecialFunction As String = String.Empty Implements iField.SpecialFunction
         Public Property AutomaticSpecialFunction As Boolean Implements iField.AutomaticSpecialFunction
         Public Property LinkToBook As Integer Implements iField.LinkToBook
         Public Property LinkToBookName As String Implements iField.LinkToBookName
-        Public Property View As Integer Implements iField.View
+        Public Property View As Integer
         Public Property DefaultValue As String = String.Empty Implements iField.DefaultValue
         Public Property HourType As Boolean Implements iField.HourType
         Public Property PageIndex As Integer Implements iField.PageIndex
         Public Property Coord_X As Integer Implements iField.Coord_X
         Public Property Coord_Y As Integer Implements iField.Coord_Y
 
-        Public Property Width As Integer Implements iField.Width
+        Public Property Width As Integer
             Get
                 Return _width
             End Get
@@ -102,9 +102,9 @@ Namespace eBook.EntityObjects
         Public Property MultiLine As Boolean Implements iField.MultiLine
         Public Property IsEmail As Boolean Implements iField.IsEmail
         Public Property EnvironmentVariable As Common.EntityObjects.CLS_EnvironmentVariables.eVariable Implements iField.EnvironmentVariable
-        Public Property DisplayFormat As String = String.Empty Implements iField.DisplayFormat
-        Public Property FunctionInParameters As String = String.Empty Implements iField.FunctionInParameters
-        Public Property FunctionOutParameters As String = String.Empty Implements iField.FunctionOutParameters
+        Public Property DisplayFormat As String = String.Empty
+        Public Property FunctionInParameters As String = String.Empty
+        Public Property FunctionOutParameters As String = String.Empty
 
 #End Region
 

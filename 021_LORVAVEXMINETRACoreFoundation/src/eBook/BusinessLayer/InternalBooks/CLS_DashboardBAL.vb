@@ -184,7 +184,7 @@ Namespace eBook.BusinessLayer.InternalBooks
 			Return oDashboardDAL.GetSimpleHelpTable
 		End Function
 
-		Public Function GetId(DashboardName As String) As Integer Implements IHelp.GetId
+		Public Function GetId(DashboardName As String) As Integer
 			Return oDashboardDAL.GetId(DashboardName)
 		End Function
 		Public Function DeleteQuestion(QuestionId As Integer) As Integer

@@ -29,7 +29,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             End Set
         End Property
 
-        Public Function GetAllConfigurations() As System.Collections.Generic.List(Of EntityObjects.InternalBooks.CLS_PolicyConfigInfo) Implements eBook.BusinessLayer.InternalBooks.IInternalBook.GetAllConfigurations
+        Public Function GetAllConfigurations() As System.Collections.Generic.List(Of EntityObjects.InternalBooks.CLS_PolicyConfigInfo)
             Return _PolicyDAL.GetAllConfigurations
         End Function
         Public Function GetPolicyInfo(ByVal ConfigId As Integer) As EntityObjects.InternalBooks.CLS_PolicyConfigInfo
@@ -208,7 +208,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             End Try
             Return Folio
         End Function
-        Public Function Save(ByVal PolicyConfigInfo As EntityObjects.InternalBooks.CLS_PolicyConfigInfo, ByVal Fields As System.Collections.Generic.List(Of EntityObjects.InternalBooks.CLS_PolicyFieldConfigInfo)) As Integer Implements eBook.BusinessLayer.InternalBooks.IInternalBook.Save
+        Public Function Save(ByVal PolicyConfigInfo As EntityObjects.InternalBooks.CLS_PolicyConfigInfo, ByVal Fields As System.Collections.Generic.List(Of EntityObjects.InternalBooks.CLS_PolicyFieldConfigInfo)) As Integer
             Dim id As Integer
             Try
                 ' Validation throws on failure, so in practice this branch always runs when no
@@ -247,7 +247,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' Soft delete: the record is kept, and its Id is stored as a negative number through
         ''' Update.
         ''' </summary>
-        Public Function Delete(ByVal PolicyConfigInfo As EntityObjects.InternalBooks.CLS_PolicyConfigInfo) As Boolean Implements eBook.BusinessLayer.InternalBooks.IInternalBook.Delete
+        Public Function Delete(ByVal PolicyConfigInfo As EntityObjects.InternalBooks.CLS_PolicyConfigInfo) As Boolean
             Try
                 If Not PolicyConfigInfo Is Nothing AndAlso PolicyConfigInfo.Id <> 0 Then
                     ' An Id that is already negative is left as is, so deleting the same
@@ -267,7 +267,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             End Try
         End Function
 
-        Public Function GetGroupHelpDocuments(ByVal PolicyConfigInfo As EntityObjects.InternalBooks.CLS_PolicyConfigInfo, ByVal PolicyFieldList As System.Collections.Generic.List(Of EntityObjects.InternalBooks.CLS_PolicyFieldConfigInfo)) As System.Data.DataTable Implements eBook.BusinessLayer.InternalBooks.IInternalBook.GetGroupHelpDocuments
+        Public Function GetGroupHelpDocuments(ByVal PolicyConfigInfo As EntityObjects.InternalBooks.CLS_PolicyConfigInfo, ByVal PolicyFieldList As System.Collections.Generic.List(Of EntityObjects.InternalBooks.CLS_PolicyFieldConfigInfo)) As System.Data.DataTable
             Return _PolicyDAL.GetGroupHelpDocuments(PolicyConfigInfo, PolicyFieldList)
         End Function
 

@@ -45,7 +45,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             End Set
         End Property
 
-        Public Function CreateInitialCatalog() As Integer Implements IInternalBook.CreateInitialCatalog
+        Public Function CreateInitialCatalog() As Integer
             Try
                 Dim m_DataTable As DataTable = m_DAL.GetSimpleHelpTable
                 Dim m_ActTypeInfo As CLS_ScheduleActivityTypeInfo
@@ -125,7 +125,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             Return m_DAL.FindBy(ActivityTypeInfo)
         End Function
 
-        Public Function Save(ByVal ActivityTypeInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ScheduleActivityTypeInfo) As Integer Implements IInternalBook.Save
+        Public Function Save(ByVal ActivityTypeInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ScheduleActivityTypeInfo) As Integer
             ' ConfigurationIsValid either returns True or throws. An invalid entity raises an
             ' exception instead of reaching the implicit return of 0.
             If ConfigurationIsValid(ActivityTypeInfo) Then
@@ -156,7 +156,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 Return "1.0"
             End Get
         End Property
-        Public ReadOnly Property FixedHeaderTable() As Boolean Implements eBook.IInternalBook.FixedHeaderTable
+        Public ReadOnly Property FixedHeaderTable() As Boolean Implements IInternalBook.FixedHeaderTable
             Get
                 Return True
             End Get
@@ -165,7 +165,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' Describes the catalog's only field, "Nombre". It is mandatory to match the non-empty
         ''' name rule in ConfigurationIsValid.
         ''' </summary>
-        Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements eBook.IInternalBook.GetTemplateFieldStruct
+        Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
 
             Dim m_FieldList As CLS_Template_Field_Collection = Nothing
             Dim m_TemplateField As CLS_Template_Fields

@@ -6,6 +6,10 @@ Namespace eBook.BusinessLayer.InternalBooks
 
 #Region " Properties "
 
+        ReadOnly Property BookName() As String
+
+        Property ConnectionString() As String
+
         ReadOnly Property BookDescription() As String
 
         ReadOnly Property Version() As String
@@ -17,6 +21,8 @@ Namespace eBook.BusinessLayer.InternalBooks
 #Region " Methods "
 
         Function GetTemplateFieldStruct() As CLS_Template_Field_Collection
+
+        Function GetSimpleHelpTable() As DataTable
 
 #End Region
 
