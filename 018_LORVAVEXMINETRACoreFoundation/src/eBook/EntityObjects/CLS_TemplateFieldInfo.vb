@@ -71,7 +71,7 @@ Namespace eBook.EntityObjects
         Public Property Formula As String = String.Empty Implements iField.Formula
         Public Property Letter As String = String.Empty Implements iField.Letter
         Public Property CalculationOrder As Integer Implements iField.CalculationOrder
-        Public Property [ReadOnly] As Boolean Implements iField.[ReadOnly]
+        Public Property [ReadOnly] As Boolean
         Public Property Definitive As Boolean Implements iField.Definitive
         Public Property FieldName As String = String.Empty
         Public Property Documentation As String = String.Empty Implements iField.Documentation

@@ -1,6 +1,7 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace eBook.BusinessLayer.InternalBooks
     Public Class CLS_BookSpecialEvent
+        Inherits CLS_InternalBook
         Implements IInternalBook
         Public Const m_FixedTableName As Boolean = True
 
@@ -8,7 +9,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' Fields stack vertically at X = 5, with Y stepping by 20 from 5 to 105. TabIndex values
         ''' run 0, 4, 8, 12, 13, 14 and are not contiguous.
         ''' </summary>
-        Public Function GetTemplateFieldStruct() As BusinessLayer.InternalBooks.CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
+        Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
             Try
                 Dim TemplateFieldCollection As New CLS_Template_Field_Collection
                 Dim TemplateField As New CLS_Template_Fields

@@ -1,0 +1,46 @@
+// Stand-in for Crystal Reports CrystalDecisions.CrystalReports.Engine.ReportDocument, written from this project's callers.
+using System;
+using System.IO;
+using CrystalDecisions.Shared;
+
+namespace CrystalDecisions.CrystalReports.Engine
+{
+    /// <summary>
+    /// A report file opened for use. The stand-in keeps the file name and the parameter values it
+    /// is given; it reads no report layout and renders nothing.
+    /// </summary>
+    public class ReportDocument : IDisposable
+    {
+        public string FileName { get; private set; } = string.Empty;
+
+        public Database Database { get; } = new Database();
+
+        public Subreports Subreports { get; } = new Subreports();
+
+        public ReportDefinition ReportDefinition { get; } = new ReportDefinition();
+
+        public DataDefinition DataDefinition { get; } = new DataDefinition();
+
+        public void Load(string filename, OpenReportMethod openMethod)
+        {
+            if (!File.Exists(filename))
+                throw new FileNotFoundException("No se encontró el archivo del reporte.", filename);
+            FileName = filename;
+        }
+
+        public void SetParameterValue(string name, object val)
+        {
+            ParameterFieldDefinition field = DataDefinition.ParameterFields.Find(p => string.Equals(p.Name, name, StringComparison.OrdinalIgnoreCase));
+            if (field == null)
+            {
+                field = new ParameterFieldDefinition(name);
+                DataDefinition.ParameterFields.Add(field);
+            }
+            field.CurrentValue = val;
+        }
+
+        public void Dispose()
+        {
+        }
+    }
+}
