@@ -12,6 +12,8 @@ Namespace CHK_NET.EntityObjects
             Public const IsActive As String = "IsActive"
             Public const ExpirationDate As String = "ExpirationDate"
             Public const Version As String = "Version"
+            Public const LicenseEnabled As String = "LicenseEnabled"
+            Public const VerificationDate As String = "VerificationDate"
         End Class
         
         Public Property ProgramCode                      As String
@@ -24,5 +26,7 @@ Namespace CHK_NET.EntityObjects
         Public Property IsActive                         As Boolean
         Public Property ExpirationDate                   As Date
         Public Property Version                          As String
+        Public Property LicenseEnabled                   As Boolean
+        Public Property VerificationDate                 As Date
     End Class
 End Namespace

@@ -21,6 +21,7 @@ Namespace CHK_NET.EntityObjects
             Public const LicenseCode                 As String = "FIELD12"
             Public const IsLibrary                   As String = "FIELD13"
             Public const ProductVersion              As String = "FIELD14"
+            Public const Enabled                     As String = "FIELD15"
         End Class
         
         Public Property LicenseId                        As Integer
@@ -48,6 +49,7 @@ Namespace CHK_NET.EntityObjects
         Public Property LicenseCode                      As String
         Public Property IsLibrary                        As Boolean
         Public Property ProductVersion                   As String
+        Public Property Enabled                          As Boolean
         
     End Class
 End Namespace

@@ -30,8 +30,20 @@ Namespace Chk_Net.BusinessLayer
         ''' This is the same relative file name that SerializeProjects and DeserializeProjects use.
         ''' </summary>
         Public Const SerializeFile As String = "Projects.sys"
+
+        ''' <summary>
+        ''' The projects file this instance reads and writes: SerializeFile in the working
+        ''' directory, or in the folder given to the constructor.
+        ''' </summary>
+        Private ProjectsFile As String = SerializeFile
+
         Public Sub New()
             DataProject = New CHK_NET.DataLayer.CLS_Project()
+        End Sub
+
+        Public Sub New(ByVal ProjectPath As String)
+            Me.New()
+            ProjectsFile = IO.Path.Combine(ProjectPath, SerializeFile)
         End Sub
 
 #Region "Local Methods"
@@ -821,7 +833,7 @@ Namespace Chk_Net.BusinessLayer
                                     Content = CLS_Encryption.AES256_Encrypt(Content)
                                     ' WriteAllText replaces the whole file. Projects that are not
                                     ' in this list are gone from Projects.sys after the write.
-                                    IO.File.WriteAllText("Projects.sys", Content)
+                                    IO.File.WriteAllText(ProjectsFile, Content)
                                 End With
                             End Using
                         End Using
@@ -842,18 +854,17 @@ Namespace Chk_Net.BusinessLayer
             Dim Projectinfo As CLS_ProjectInfo
 
             Try
-                ' Projects.sys is a relative path, so it is resolved against the current working
-                ' directory. Starting from another folder reads or misses a different file. A
-                ' missing file, or one whose first table has no rows, leaves the result as
-                ' Nothing.
-                If IO.File.Exists("Projects.sys") Then
-                    Dim Content As String = IO.File.ReadAllText("Projects.sys")
+                ' Without a folder given to the constructor, Projects.sys is resolved against the
+                ' current working directory. A missing file, or one whose first table has no rows,
+                ' leaves the result as Nothing.
+                If IO.File.Exists(ProjectsFile) Then
+                    Dim Content As String = IO.File.ReadAllText(ProjectsFile)
                     ' A file that is not Base64 is treated as plain XML. It is rewritten in
                     ' encrypted form for later runs, and this call still parses the plain text
                     ' already held in Content. Only a Base64 file is decrypted before parsing.
                     If Not Funciones.IsBase64String(Content) Then
                         Dim data As String = CLS_Encryption.AES256_Encrypt(Content)
-                        IO.File.WriteAllText("Projects.sys", data)
+                        IO.File.WriteAllText(ProjectsFile, data)
                     Else
                         Content = CLS_Encryption.AES256_Decrypt(Content)
                     End If
