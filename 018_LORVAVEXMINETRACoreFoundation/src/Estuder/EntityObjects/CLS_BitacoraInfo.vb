@@ -23,6 +23,31 @@ Public Class CLS_BitacoraInfo
         Backup = 11                     '11
         Satellites = 12                 '12
         Chk_Version = 13                '13
+        ' Kinds of entry the newer programs log.
+        [BackupCreated] = 14
+        [ConfigurarMenú] = 15
+        [EjecutarTareas] = 16
+        [Error] = 17
+        [Errores] = 18
+        [FISCAL] = 19
+        [Importacion] = 20
+        [Information] = 21
+        [Insert] = 22
+        [LOGA_REC_FB_DIS] = 23
+        [Launch] = 24
+        [Mensaje] = 25
+        [Message] = 26
+        [Normal] = 27
+        [ProcesoDescargaDeComprobantes] = 28
+        [Smart] = 29
+        [Solicitud] = 30
+        [System] = 31
+        [Tutorial] = 32
+        [UNLICENCED] = 33
+        [User] = 34
+        [VerificacionCanceladosSAT] = 35
+        [dashboards] = 36
+        [eNasalib] = 37
     End Enum
 
     ''' <summary>

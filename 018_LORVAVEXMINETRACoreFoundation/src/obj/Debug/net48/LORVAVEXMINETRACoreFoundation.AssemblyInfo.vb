@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+8c186715d330e29896cbd5b5ce50c3fe5acb8881"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+5caca49cac2ec2cf172dd4843b1eb348e771bd54"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
