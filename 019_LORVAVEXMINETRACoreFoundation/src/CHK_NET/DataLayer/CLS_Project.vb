@@ -66,7 +66,7 @@ Namespace CHK_NET.DataLayer
         ''' </summary>
         Public Function FinaleBookVerificationStruct(ByVal ConnectionString As String) As Boolean
             Dim Maestra As New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
-            For Each Row As DataRow In GetTable(ConnectionString, String.Format("SELECT [Id] FROM [{0}]", eBOOK.DataLayer.CLS_MAESTRA.BookTable)).Rows
+            For Each Row As DataRow In GetTable(ConnectionString, String.Format("SELECT [Id] FROM [{0}]", eBOOK.DataLayer.CLS_Conf_Bloq.TableName)).Rows
                 Maestra.CreateBookTablesOnlyFixedFields(CInt(Row("Id")))
             Next
             Return True

@@ -6,7 +6,7 @@ Namespace Common.DataLayer
     ''' Shared work of the data-layer classes: commands whose values travel as parameters (@p0,
     ''' @p1, ... in the order given) and the mapping between an entity object and a table row. The
     ''' column of a property is the constant of the same name in the entity's nested FieldName (or
-    ''' FieldNames) class, else the property name itself.
+    ''' FieldNames, DatabaseFieldNames) class, else the property name itself.
     ''' </summary>
     Friend Module ModDataHelper
 
@@ -59,13 +59,13 @@ Namespace Common.DataLayer
         ''' Property name to column name, for every public read-write property of simple type.
         ''' </summary>
         Friend Function Columns(ByVal EntityType As Type) As Dictionary(Of String, String)
-            Dim Names As Type = If(EntityType.GetNestedType("FieldName"), EntityType.GetNestedType("FieldNames"))
+            Dim Names As Type = If(If(EntityType.GetNestedType("FieldName"), EntityType.GetNestedType("FieldNames")), EntityType.GetNestedType("DatabaseFieldNames"))
             Dim Result As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each Prop As PropertyInfo In EntityType.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
                 If Not Prop.CanRead OrElse Not Prop.CanWrite OrElse Prop.GetIndexParameters().Length > 0 Then Continue For
                 Dim PropType As Type = If(Nullable.GetUnderlyingType(Prop.PropertyType), Prop.PropertyType)
                 If Not (PropType.IsPrimitive OrElse PropType.IsEnum OrElse PropType Is GetType(String) OrElse PropType Is GetType(Date) _
-                        OrElse PropType Is GetType(Decimal) OrElse PropType Is GetType(Byte())) Then Continue For
+                        OrElse PropType Is GetType(Decimal) OrElse PropType Is GetType(Byte()) OrElse PropType Is GetType(Object)) Then Continue For
                 Dim Column As String = Prop.Name
                 If Names IsNot Nothing Then
                     Dim Field As FieldInfo = Names.GetField(Prop.Name, BindingFlags.Public Or BindingFlags.Static Or BindingFlags.IgnoreCase)
@@ -80,22 +80,30 @@ Namespace Common.DataLayer
         Friend Function ToEntity(Of T As New)(ByVal Row As DataRow) As T
             If Row Is Nothing Then Return Nothing
             Dim Entity As New T
-            For Each Pair As KeyValuePair(Of String, String) In Columns(GetType(T))
+            Fill(Entity, Row)
+            Return Entity
+        End Function
+
+        ''' <summary>Copies the row's columns into the properties of an existing object.</summary>
+        Friend Sub Fill(ByVal Entity As Object, ByVal Row As DataRow)
+            Dim EntityType As Type = Entity.GetType()
+            For Each Pair As KeyValuePair(Of String, String) In Columns(EntityType)
                 If Not Row.Table.Columns.Contains(Pair.Value) OrElse IsDBNull(Row(Pair.Value)) Then Continue For
-                Dim Prop As PropertyInfo = GetType(T).GetProperty(Pair.Key)
+                Dim Prop As PropertyInfo = EntityType.GetProperty(Pair.Key)
                 Dim PropType As Type = If(Nullable.GetUnderlyingType(Prop.PropertyType), Prop.PropertyType)
                 Dim Value As Object = Row(Pair.Value)
                 If PropType.IsEnum Then
                     Value = [Enum].ToObject(PropType, Convert.ToInt32(Value))
                 ElseIf PropType Is GetType(Char) Then
                     Value = If(CStr(Value).Length > 0, CStr(Value)(0), Nothing)
-                ElseIf PropType IsNot GetType(Byte()) Then
+                ElseIf PropType Is GetType(Boolean) AndAlso TypeOf Value Is String Then
+                    Value = CStr(Value).Trim() = "1" OrElse String.Equals(CStr(Value).Trim(), "True", StringComparison.OrdinalIgnoreCase)
+                ElseIf PropType IsNot GetType(Byte()) AndAlso PropType IsNot GetType(Object) Then
                     Value = Convert.ChangeType(Value, PropType, Globalization.CultureInfo.InvariantCulture)
                 End If
                 Prop.SetValue(Entity, Value, Nothing)
             Next
-            Return Entity
-        End Function
+        End Sub
 
         Friend Function ToList(Of T As New)(ByVal Table As DataTable) As List(Of T)
             Dim Result As New List(Of T)

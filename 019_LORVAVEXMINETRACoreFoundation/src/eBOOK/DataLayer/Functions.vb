@@ -1,0 +1,152 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+
+Namespace eBOOK.DataLayer
+    ''' <summary>
+    ''' Storage of documents in books. A book's header table holds one row per document, numbered
+    ''' by Num_Doc (also kept in Doc_Cve_Doc and Dato_Id), with the book's Id in Bok_Cve_Bol and
+    ''' Assem_Status 0 while the document is alive; its detail table holds the document's lines.
+    ''' </summary>
+    Public Module Functions
+
+        Public Const DocumentNumberField As String = "Num_Doc"
+        Public Const DocumentKeyField As String = "Doc_Cve_Doc"
+        Public Const DataIdField As String = "Dato_Id"
+        Public Const BookIdField As String = "Bok_Cve_Bol"
+        Public Const StatusField As String = "Assem_Status"
+        Public Const LineNumberField As String = "Num_Lin"
+
+        ''' <summary>Values written into the template field tables for yes/no settings.</summary>
+        Public Const Constante_ValorSi As String = "SI"
+        Public Const Constante_ValorNo As String = "NO"
+        Public Const Constante_EstadoSi As String = "SI"
+        Public Const Constante_EstadoNo As String = "NO"
+        Public Const Constante_FlagSi As Char = "1"c
+        Public Const Constante_FlagNo As Char = "0"c
+
+        ''' <summary>Field types of a template besides TEXTO, FECHA, CLAVE and NUMERO.</summary>
+        Public Const Constant_FieldTime As String = "HORA"
+        Public Const Constant_FieldCheck As String = "CHECK"
+
+        ''' <summary>Columns of the table description getTableSchema returns.</summary>
+        Public Const Constant_FieldColumn As String = "COLUMN_NAME"
+        Public Const Constant_FieldDataType As String = "DATA_TYPE"
+        Public Const Constant_FieldLenght As String = "CHARACTER_MAXIMUM_LENGTH"
+
+        Friend ReadOnly HeaderFixedFields As String() = {
+            "[Num_Doc] INT NOT NULL PRIMARY KEY", "[Doc_Cve_Doc] INT NULL", "[Dato_Id] INT NULL", "[Bok_Cve_Bol] INT NULL", "[Assem_Status] INT NOT NULL DEFAULT 0"}
+        Friend ReadOnly DetailFixedFields As String() = {
+            "[Num_Doc] INT NOT NULL", "[Num_Lin] INT NOT NULL", "[Doc_Cve_Doc] INT NULL", "[Bok_Cve_Bol] INT NULL"}
+
+        ''' <summary>Names a template field may not take, because the book tables use them.</summary>
+        Public ReadOnly Property ReservedNames As String()
+            Get
+                Return {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField, LineNumberField}
+            End Get
+        End Property
+
+        Private Function Connection(ByVal ConnectionString As String) As String
+            Return If(String.IsNullOrEmpty(ConnectionString), PROCNASA.GLOBAL.CONFIG.SystemConnectionString, ConnectionString)
+        End Function
+
+        Public Function GetHeaderTableName(ByVal BookName As String, Optional ByVal ConnectionString As String = Nothing) As String
+            Return New CLS_MAESTRA With {.ConnectionString = Connection(ConnectionString)}.GetHeaderTableName(BookName)
+        End Function
+
+        Public Function GetHeaderTableName(ByVal BookId As Integer, Optional ByVal ConnectionString As String = Nothing) As String
+            Dim Book = New CLS_Conf_Bloq(Connection(ConnectionString)).GetBook(BookId)
+            If Book Is Nothing Then Return String.Empty
+            Return If(String.IsNullOrEmpty(Book.HeaderTableName), String.Format("T_{0}", Book.Id), Book.HeaderTableName)
+        End Function
+
+        Public Function GetDetailTableName(ByVal BookName As String, Optional ByVal ConnectionString As String = Nothing) As String
+            Return New CLS_MAESTRA With {.ConnectionString = Connection(ConnectionString)}.GetDetailTableName(BookName)
+        End Function
+
+        ''' <summary>The given columns of the rows of a table that meet the filter.</summary>
+        Public Function GetSimpleQueryTable(ByVal Fields As String(), ByVal TableName As String, ByVal Filter As String, Optional ByVal ConnectionString As String = Nothing) As DataTable
+            Dim Sql As String = String.Format("SELECT {0} FROM [{1}]", String.Join(", ", Fields.Select(Function(f) "[" & f & "]")), TableName)
+            If Not String.IsNullOrWhiteSpace(Filter) Then Sql &= " WHERE " & Filter
+            Return GetTable(Connection(ConnectionString), Sql)
+        End Function
+
+        ''' <summary>Name, type and length of each column of the table.</summary>
+        Public Function getTableSchema(ByVal TableName As String, Optional ByVal ConnectionString As String = Nothing) As DataTable
+            Return GetTable(Connection(ConnectionString), String.Format("SELECT [{0}], [{1}], [{2}] FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @p0 ORDER BY ORDINAL_POSITION",
+                                                                      Constant_FieldColumn, Constant_FieldDataType, Constant_FieldLenght), TableName)
+        End Function
+
+        ''' <summary>
+        ''' Stores a new document in the book, with its lines when given, and returns its number.
+        ''' </summary>
+        Public Function InsertinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), Optional ByVal Details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional ByVal ConnectionString As String = Nothing) As Integer
+            Dim Conn As String = Connection(ConnectionString)
+            Dim Maestra As New CLS_MAESTRA With {.ConnectionString = Conn}
+            Dim Table As String = Maestra.GetHeaderTableName(BookName)
+            Dim BookId As Integer = New CLS_Conf_Bloq(Conn).GetBookId(BookName)
+            Dim Number As Integer = Convert.ToInt32(GetValue(Conn, String.Format("SELECT ISNULL(MAX([{1}]), 0) + 1 FROM [{0}]", Table, DocumentNumberField)))
+            Dim Names As New List(Of String) From {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField}
+            Dim Parameters As New List(Of Object) From {Number, Number, Number, BookId, 0}
+            For Each Field As CLS_FieldValues In Values
+                If Names.Contains(Field.FieldName, StringComparer.OrdinalIgnoreCase) Then Continue For
+                Names.Add(Field.FieldName)
+                Parameters.Add(Field.DatabaseValue())
+            Next
+            Execute(Conn, String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", Table, String.Join(", ", Names.Select(Function(n) "[" & n & "]")),
+                                        String.Join(", ", Enumerable.Range(0, Names.Count).Select(Function(i) "@p" & i.ToString()))), Parameters.ToArray())
+            SaveDetails(Conn, Maestra.GetDetailTableName(BookName), BookId, Number, Details)
+            Return Number
+        End Function
+
+        Public Function InsertinBook(ByVal BookId As Integer, ByVal Values As List(Of CLS_FieldValues), Optional ByVal Details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional ByVal ConnectionString As String = Nothing) As Integer
+            Return InsertinBook(New CLS_Conf_Bloq(Connection(ConnectionString)).GetBook(BookId).Name, Values, Details, ConnectionString)
+        End Function
+
+        ''' <summary>
+        ''' Writes the values over the document's header and, when lines are given, replaces its
+        ''' lines; returns the rows of the header changed.
+        ''' </summary>
+        Public Function UpdateinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), Optional ByVal Details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional ByVal DocumentId As Long = 0, Optional ByVal ConnectionString As String = Nothing) As Integer
+            Dim Conn As String = Connection(ConnectionString)
+            Dim Maestra As New CLS_MAESTRA With {.ConnectionString = Conn}
+            Dim Sets As New List(Of String)
+            Dim Parameters As New List(Of Object) From {CInt(DocumentId)}
+            For Each Field As CLS_FieldValues In Values
+                If Array.Exists(ReservedNames, Function(n) String.Equals(n, Field.FieldName, StringComparison.OrdinalIgnoreCase)) Then Continue For
+                Sets.Add(String.Format("[{0}] = @p{1}", Field.FieldName, Parameters.Count))
+                Parameters.Add(Field.DatabaseValue())
+            Next
+            Dim Changed As Integer = 0
+            If Sets.Count > 0 Then
+                Changed = Execute(Conn, String.Format("UPDATE [{0}] SET {1} WHERE [{2}] = @p0", Maestra.GetHeaderTableName(BookName), String.Join(", ", Sets), DocumentNumberField), Parameters.ToArray())
+            End If
+            If Details IsNot Nothing Then
+                Dim DetailTable As String = Maestra.GetDetailTableName(BookName)
+                Execute(Conn, String.Format("DELETE FROM [{0}] WHERE [{1}] = @p0", DetailTable, DocumentNumberField), CInt(DocumentId))
+                SaveDetails(Conn, DetailTable, New CLS_Conf_Bloq(Conn).GetBookId(BookName), CInt(DocumentId), Details)
+            End If
+            Return Changed
+        End Function
+
+        Public Function UpdateinBook(ByVal BookId As Integer, ByVal Values As List(Of CLS_FieldValues), Optional ByVal Details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional ByVal DocumentId As Long = 0, Optional ByVal ConnectionString As String = Nothing) As Integer
+            Return UpdateinBook(New CLS_Conf_Bloq(Connection(ConnectionString)).GetBook(BookId).Name, Values, Details, DocumentId, ConnectionString)
+        End Function
+
+        Private Sub SaveDetails(ByVal Conn As String, ByVal DetailTable As String, ByVal BookId As Integer, ByVal Number As Integer, ByVal Details As List(Of List(Of CLS_FieldValues)))
+            If Details Is Nothing Then Exit Sub
+            Dim Line As Integer = 0
+            For Each Detail As List(Of CLS_FieldValues) In Details
+                Line += 1
+                Dim Names As New List(Of String) From {DocumentNumberField, LineNumberField, DocumentKeyField, BookIdField}
+                Dim Parameters As New List(Of Object) From {Number, Line, Number, BookId}
+                For Each Field As CLS_FieldValues In Detail
+                    If Names.Contains(Field.FieldName, StringComparer.OrdinalIgnoreCase) Then Continue For
+                    Names.Add(Field.FieldName)
+                    Parameters.Add(Field.DatabaseValue())
+                Next
+                Execute(Conn, String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", DetailTable, String.Join(", ", Names.Select(Function(n) "[" & n & "]")),
+                                            String.Join(", ", Enumerable.Range(0, Names.Count).Select(Function(i) "@p" & i.ToString()))), Parameters.ToArray())
+            Next
+        End Sub
+
+    End Module
+End Namespace
