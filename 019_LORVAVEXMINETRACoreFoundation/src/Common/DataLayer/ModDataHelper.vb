@@ -123,7 +123,7 @@ Namespace Common.DataLayer
         Private Function ColumnValue(ByVal Entity As Object, ByVal PropertyName As String) As Object
             Dim Value As Object = Entity.GetType().GetProperty(PropertyName).GetValue(Entity, Nothing)
             If Value IsNot Nothing AndAlso Value.GetType().IsEnum Then Return Convert.ToInt32(Value)
-            If TypeOf Value Is Char Then Return CStr(Value)
+            If TypeOf Value Is Char Then Return If(CChar(Value) = ControlChars.NullChar, CObj(DBNull.Value), CStr(Value))
             If TypeOf Value Is Date AndAlso CDate(Value) < New Date(1753, 1, 1) Then Return DBNull.Value
             Return Value
         End Function

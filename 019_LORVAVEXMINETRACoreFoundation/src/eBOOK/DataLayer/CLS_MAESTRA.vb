@@ -53,6 +53,22 @@ Namespace eBOOK.DataLayer
             Return True
         End Function
 
+        ''' <summary>Adds to the book's tables the columns of the template's fields they lack.</summary>
+        Friend Sub AddMissingColumns(ByVal Book As CLS_BookInfo, ByVal TemplateId As Integer)
+            Dim Tables As New Dictionary(Of Char, String) From {
+                {"E"c, If(String.IsNullOrEmpty(Book.HeaderTableName), String.Format("T_{0}", Book.Id), Book.HeaderTableName)},
+                {"D"c, If(String.IsNullOrEmpty(Book.DetailTableName), String.Format("TD_{0}", Book.Id), Book.DetailTableName)}}
+            For Each Pair As KeyValuePair(Of Char, String) In Tables
+                If Not PROCNASA.DataAccess.SqlHelper.TableExists(Pair.Value, ConnectionString) Then Continue For
+                For Each Definition As String In TemplateFields(TemplateId, Pair.Key)
+                    Dim Column As String = Definition.Substring(1, Definition.IndexOf("]"c) - 1)
+                    If Not PROCNASA.DataAccess.SqlHelper.TableContainsColumn(Pair.Value, Column, ConnectionString) Then
+                        Execute(ConnectionString, String.Format("ALTER TABLE [{0}] ADD {1}", Pair.Value, Definition))
+                    End If
+                Next
+            Next
+        End Sub
+
         ''' <summary>Column definitions of the template's fields of one section.</summary>
         Private Function TemplateFields(ByVal TemplateId As Integer, ByVal Section As Char) As List(Of String)
             Dim Result As New List(Of String)
