@@ -15,7 +15,7 @@ Namespace CHK_NET.DataLayer
 
         ''' <summary>The stored licence, or Nothing when none has been saved.</summary>
         Public Function GetEntityObject() As CLS_LocalLicenseInfo
-            Return FirstOrNothing(Of CLS_LocalLicenseInfo)(GetTable(ConnectionString, String.Format("SELECT TOP 1 * FROM [{0}]", TableName)))
+            Return FirstOrNothing(Of CLS_LocalLicenseInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}]", TableName)))
         End Function
 
         ''' <summary>Replaces the stored licence with this one.</summary>

@@ -18,12 +18,12 @@ Namespace Estuder.DataLayer
 
         ''' <summary>The configuration of the user (the general one for an empty name), or Nothing.</summary>
         Public Function GetConfig(ByVal UserName As String) As CLS_EstuderConfigurationInfo
-            Return FirstOrNothing(Of CLS_EstuderConfigurationInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE ISNULL([{1}], '') = @p0", TableName, CLS_EstuderConfigurationInfo.FieldName.UserName), If(UserName, String.Empty)))
+            Return FirstOrNothing(Of CLS_EstuderConfigurationInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE COALESCE([{1}], '') = @p0", TableName, CLS_EstuderConfigurationInfo.FieldName.UserName), If(UserName, String.Empty)))
         End Function
 
         ''' <summary>The general configuration kept in the corporate DbMinetra database.</summary>
         Public Function GetConfigDbMinetra() As CLS_EstuderConfigurationInfo
-            Return FirstOrNothing(Of CLS_EstuderConfigurationInfo)(GetTable(PROCNASA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString, String.Format("SELECT * FROM [{0}] WHERE ISNULL([{1}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.UserName)))
+            Return FirstOrNothing(Of CLS_EstuderConfigurationInfo)(GetTable(PROCNASA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString, String.Format("SELECT * FROM [{0}] WHERE COALESCE([{1}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.UserName)))
         End Function
 
         Public Function Insert(ByVal ConfigInfo As CLS_EstuderConfigurationInfo) As Integer
@@ -36,12 +36,12 @@ Namespace Estuder.DataLayer
 
         ''' <summary>The background image of the general configuration.</summary>
         Public Function GetImageData() As Byte()
-            Return TryCast(GetValue(ConnectionString, String.Format("SELECT [Image] FROM [{0}] WHERE ISNULL([{1}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.UserName)), Byte())
+            Return TryCast(GetValue(ConnectionString, String.Format("SELECT [Image] FROM [{0}] WHERE COALESCE([{1}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.UserName)), Byte())
         End Function
 
         ''' <summary>The logo of the general configuration.</summary>
         Public Function GetLogoFileData() As Byte()
-            Return TryCast(GetValue(ConnectionString, String.Format("SELECT [{1}] FROM [{0}] WHERE ISNULL([{2}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.LogoFileData, CLS_EstuderConfigurationInfo.FieldName.UserName)), Byte())
+            Return TryCast(GetValue(ConnectionString, String.Format("SELECT [{1}] FROM [{0}] WHERE COALESCE([{2}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.LogoFileData, CLS_EstuderConfigurationInfo.FieldName.UserName)), Byte())
         End Function
 
         ''' <summary>Marks the project as a training project, remembering the production project to return to.</summary>
@@ -51,7 +51,7 @@ Namespace Estuder.DataLayer
 
         ''' <summary>The menu option run at start-up (0 when there is none).</summary>
         Public Function GetOptionType() As Integer
-            Return Convert.ToInt32(GetValue(ConnectionString, String.Format("SELECT [{1}] FROM [{0}] WHERE ISNULL([{2}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.OptionTypeId, CLS_EstuderConfigurationInfo.FieldName.UserName)))
+            Return Convert.ToInt32(GetValue(ConnectionString, String.Format("SELECT [{1}] FROM [{0}] WHERE COALESCE([{2}], '') = ''", TableName, CLS_EstuderConfigurationInfo.FieldName.OptionTypeId, CLS_EstuderConfigurationInfo.FieldName.UserName)))
         End Function
 
         ''' <summary>Clears the start-up option once it has been handed on; returns the rows changed.</summary>

@@ -83,7 +83,7 @@ Namespace eBOOK.DataLayer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = Conn}
             Dim Table As String = Maestra.GetHeaderTableName(BookName)
             Dim BookId As Integer = New CLS_Conf_Bloq(Conn).GetBookId(BookName)
-            Dim Number As Integer = Convert.ToInt32(GetValue(Conn, String.Format("SELECT ISNULL(MAX([{1}]), 0) + 1 FROM [{0}]", Table, DocumentNumberField)))
+            Dim Number As Integer = Convert.ToInt32(GetValue(Conn, String.Format("SELECT COALESCE(MAX([{1}]), 0) + 1 FROM [{0}]", Table, DocumentNumberField)))
             Dim Names As New List(Of String) From {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField}
             Dim Parameters As New List(Of Object) From {Number, Number, Number, BookId, 0}
             For Each Field As CLS_FieldValues In Values
