@@ -59,7 +59,7 @@ Namespace Common.DataLayer
         ''' Property name to column name, for every public read-write property of simple type.
         ''' </summary>
         Friend Function Columns(ByVal EntityType As Type) As Dictionary(Of String, String)
-            Dim Names As Type = If(If(EntityType.GetNestedType("FieldName"), EntityType.GetNestedType("FieldNames")), EntityType.GetNestedType("DatabaseFieldNames"))
+            Dim Names As Type = {"FieldName", "FieldNames", "FieldsNames", "DatabaseFieldNames"}.Select(Function(n) EntityType.GetNestedType(n)).FirstOrDefault(Function(t) t IsNot Nothing)
             Dim Result As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each Prop As PropertyInfo In EntityType.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
                 If Not Prop.CanRead OrElse Not Prop.CanWrite OrElse Prop.GetIndexParameters().Length > 0 Then Continue For

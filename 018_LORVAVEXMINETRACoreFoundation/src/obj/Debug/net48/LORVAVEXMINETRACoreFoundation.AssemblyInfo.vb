@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+ffd081a3abf53817a3b6fafa6d0c5a8536f1c94f"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+91427dba45774f2b57003f48a45a0faf801e1f94"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
