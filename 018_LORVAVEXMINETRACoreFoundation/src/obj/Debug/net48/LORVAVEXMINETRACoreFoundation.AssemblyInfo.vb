@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+91427dba45774f2b57003f48a45a0faf801e1f94"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+dbcc3dac8bacd6ac3ce42a4ff637c3c275b361b9"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
