@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+6073f0cc484cefbae0ea2923437d08dfc318dbbf"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+931f900353cf152146f607f12607371f1c949db4"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
