@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+241de1aef0f66c40fe10f691aefaf6ae5735059c"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+de336374488b12f2b6103151ff9becf9c81ba376"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("LORVAVEX.MINETRA.CoreFoundation"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
