@@ -1,4 +1,4 @@
-Namespace eBook.EntityObjects.InternalBooks
+﻿Namespace eBook.EntityObjects.InternalBooks
 Public Class CLS_ComplementaryTemplateControlInfo
 
     Public Property Id As Integer
@@ -32,10 +32,13 @@ Public Class CLS_ComplementaryTemplateControlInfo
         Report = 1
         Book = 2
         View = 3
+        Reports = Report
+        Views = View
     End Enum
     Public Enum eTemplateComplementaryControlTypes
         DataGrid
         Label
+        eControl
     End Enum
 End Class
 End Namespace
