@@ -443,7 +443,7 @@ Partial Public Class CLS_ControlBase
 
             ' A reserved name stops the insert before any SQL is built; the user sees a message
             ' and the result is 0.
-            If isReservedName(_Nombre.Trim) = False Then
+            If eBOOK.DataLayer.CLS_Book.isReservedName(_Nombre.Trim) = False Then
 
                 ' The type is trimmed and upper-cased before matching, so the STR_ constants must
                 ' be upper case to ever match.

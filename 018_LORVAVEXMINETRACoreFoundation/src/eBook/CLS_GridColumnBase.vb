@@ -286,7 +286,7 @@ Public Class CLS_GridColumnBase
         Dim RowsAffected As Integer = 0
         Dim sql As String = String.Empty
         Try
-            If Not isReservedName(_Nombre.Trim) Then
+            If Not eBOOK.DataLayer.CLS_Book.isReservedName(_Nombre.Trim) Then
                 Select Case _TipoCampo.Trim.ToUpper
                     Case "DELLISTBOX", "LISTBOX", "LINKTABLE1", "LINKTABLE2"
                         Dim caption As String = String.Empty

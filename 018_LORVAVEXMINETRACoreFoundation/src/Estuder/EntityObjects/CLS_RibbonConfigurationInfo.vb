@@ -27,6 +27,13 @@ Public Class CLS_RibbonConfigurationInfo
         Public Const ProgramCode As String = "ProgramCode"
     End Class
 
+    ''' <summary>The kinds of ribbon element (ItemType): a page holds groups, a group holds elements.</summary>
+    Public Enum TipoElemento
+        Pagina = 0
+        Grupo = 1
+        Elemento = 2
+    End Enum
+
     ''' <summary>
     ''' None of these fields has an initializer. The integers start at 0, and mDescripcion and
     ''' mProgramCode start as Nothing until a row is loaded.

@@ -21,6 +21,16 @@ Public Class CLS_FirmaDelDocumentoInfo
         Public Const FechaDevolucion As String = "FechaDevolucion"
     End Class
 
+    ''' <summary>The book's fields, in the order of FieldName (the template's BaseField).</summary>
+    Public Enum Fields
+        Id
+        FechaFirmado
+        Iniciales
+        GrupoFirmante
+        DocId
+        Ciclo
+    End Enum
+
     Public Property Id As Integer
 
     Public Property FechaFirmado As Date
