@@ -162,8 +162,8 @@ Public Class CLS_ContactDirectoryConfigBAL
 
     Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
         ' Xfld is added by reference, so each field needs its own instance.
-        Dim XCollect As New DataLayer.CLS_Template_Field_Collection
-        Dim Xfld As New DataLayer.CLS_Template_Fields
+        Dim XCollect As New CLS_Template_Field_Collection
+        Dim Xfld As New CLS_Template_Fields
 
         '#Base 1 Tipo Directorio
         With Xfld
@@ -185,7 +185,7 @@ Public Class CLS_ContactDirectoryConfigBAL
 
         ' A fresh object is needed before each block; reusing the previous instance would leave
         ' every entry holding the last field's values.
-        Xfld = New DataLayer.CLS_Template_Fields
+        Xfld = New CLS_Template_Fields
         '#Base 2 Descripcion
         With Xfld
             .BaseField = 2
@@ -203,7 +203,7 @@ Public Class CLS_ContactDirectoryConfigBAL
             XCollect.Add(Xfld)
         End With
 
-        Xfld = New DataLayer.CLS_Template_Fields
+        Xfld = New CLS_Template_Fields
         '#Base 3 Cadena de Conexión
         With Xfld
             .BaseField = 3
@@ -221,7 +221,7 @@ Public Class CLS_ContactDirectoryConfigBAL
             XCollect.Add(Xfld)
         End With
 
-        Xfld = New DataLayer.CLS_Template_Fields
+        Xfld = New CLS_Template_Fields
         '#Base 4
         With Xfld
             .BaseField = 4
@@ -239,7 +239,7 @@ Public Class CLS_ContactDirectoryConfigBAL
             XCollect.Add(Xfld)
         End With
 
-        Xfld = New DataLayer.CLS_Template_Fields
+        Xfld = New CLS_Template_Fields
         'Base 0 Login
         With Xfld
             ' Login uses base field 0 but is added last, so it appears at the bottom of the form
