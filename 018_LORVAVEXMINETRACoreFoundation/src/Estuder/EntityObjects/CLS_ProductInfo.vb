@@ -19,6 +19,15 @@ Public Class CLS_ProductInfo
     ''' </summary>
     Public Const Field_EstuderVersion As String = "EstuderVersion"
 
+    ''' <summary>Table that holds the installed Estuder version (one row).</summary>
+    Public Const TABLE_NAME As String = "PRODUCT_INFO"
+
+    ''' <summary>Column names.</summary>
+    Public Class FN
+        Public Const ID As String = Field_Id
+        Public Const EstuderVersion As String = Field_EstuderVersion
+    End Class
+
 
     Private mId As Long
     ''' <summary>
