@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text.RegularExpressions
+Imports LORVAVEX.EVRERA.Data
 
 Namespace CHK_NET.DataLayer
     ''' <summary>
@@ -54,5 +55,53 @@ Namespace CHK_NET.DataLayer
             Return If(Found.Success, Found.Groups(1).Value, Nothing)
         End Function
 
+
+        ''' <summary>
+        ''' The tables a script creates, one DatabaseSchemaDataTable each with a row per column
+        ''' (name, type, identity, nullability, default), as SqlHelper creates and verifies them.
+        ''' </summary>
+        Friend Function TableStruct(ByVal FileName As String) As DataSet
+            Dim Result As New DataSet(Path.GetFileNameWithoutExtension(FileName))
+            For Each Batch As String In Batches(Script(FileName))
+                Dim Found As Match = Regex.Match(Batch, "CREATE\s+TABLE\s+(?:\[?dbo\]?\.)?\[?(\w+)\]?\s*\(", RegexOptions.IgnoreCase)
+                If Not Found.Success Then Continue For
+                Dim Table As New GeneralTables.DatabaseSchemaDataTable(Found.Groups(1).Value)
+                Dim Body As String = Batch.Substring(Found.Index + Found.Length, Batch.LastIndexOf(")"c) - Found.Index - Found.Length)
+                For Each Definition As String In TopLevelParts(Body)
+                    Dim Column As Match = Regex.Match(Definition, "^\s*\[?(\w+)\]?\s+(.*)$", RegexOptions.Singleline)
+                    If Not Column.Success OrElse Regex.IsMatch(Column.Groups(1).Value, "^(CONSTRAINT|PRIMARY|UNIQUE|FOREIGN|CHECK|INDEX)$", RegexOptions.IgnoreCase) Then Continue For
+                    Dim Rest As String = Column.Groups(2).Value
+                    Dim Row As GeneralTables.DatabaseSchemaRow = CType(Table.NewRow(), GeneralTables.DatabaseSchemaRow)
+                    Row.FieldName = Column.Groups(1).Value
+                    Row.SQLTypeName = Regex.Match(Rest, "^\[?\w+\]?(\s*\([^)]*\))?").Value.Replace("[", "").Replace("]", "")
+                    Row.IsIdentity = Regex.IsMatch(Rest, "\bIDENTITY\b", RegexOptions.IgnoreCase)
+                    Row.AllowNull = Not Regex.IsMatch(Rest, "\bNOT\s+NULL\b|\bPRIMARY\s+KEY\b", RegexOptions.IgnoreCase)
+                    Row.DefaultValue = Regex.Match(Rest, "\bDEFAULT\s+(\([^)]*\)|'[^']*'|[^\s,]+)", RegexOptions.IgnoreCase).Groups(1).Value
+                    Table.Rows.Add(Row)
+                Next
+                Result.Tables.Add(Table)
+            Next
+            Return Result
+        End Function
+
+        ''' <summary>The comma-separated parts of a column list, leaving commas inside brackets alone.</summary>
+        Private Function TopLevelParts(ByVal Body As String) As List(Of String)
+            Dim Parts As New List(Of String)
+            Dim Depth As Integer = 0
+            Dim Start As Integer = 0
+            For i As Integer = 0 To Body.Length - 1
+                Select Case Body(i)
+                    Case "("c : Depth += 1
+                    Case ")"c : Depth -= 1
+                    Case ","c
+                        If Depth = 0 Then
+                            Parts.Add(Body.Substring(Start, i - Start))
+                            Start = i + 1
+                        End If
+                End Select
+            Next
+            Parts.Add(Body.Substring(Start))
+            Return Parts
+        End Function
     End Module
 End Namespace
