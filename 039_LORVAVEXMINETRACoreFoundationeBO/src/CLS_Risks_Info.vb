@@ -31,6 +31,10 @@ Public Class CLS_Risks_Info
         HIGH = 2
         <ComponentModel.Description("Crítico")>
         CRITICAL = 3
+        Low_Risk = LOW
+        Medium_Risk = MEDIUM
+        High_Risk = HIGH
+        Critical_Risk = CRITICAL
     End Enum
 #Enable Warning IDE1006 ' Estilos de nombres
 

@@ -21,6 +21,10 @@ Namespace Common.EntityObjects
             LoginYSusSubordinados
             MesProcesoSinf
             AnioProcesoSinf
+            MesPolizas
+            AnioPolizas
+            ProcLorvavex
+            ProcLorvavex_Rev
         End Enum
         ''' <summary>
         '''     Obtiene el valor actual de las variables de entorno, por ej: Nombre del Usuario Actual, Fecha Actual del Servidor

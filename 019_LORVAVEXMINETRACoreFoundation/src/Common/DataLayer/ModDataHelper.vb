@@ -1,4 +1,4 @@
-Imports System.Data.SqlClient
+﻿Imports System.Data.SqlClient
 Imports System.Reflection
 
 Namespace Common.DataLayer
@@ -63,6 +63,8 @@ Namespace Common.DataLayer
             Dim Result As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each Prop As PropertyInfo In EntityType.GetProperties(BindingFlags.Public Or BindingFlags.Instance)
                 If Not Prop.CanRead OrElse Not Prop.CanWrite OrElse Prop.GetIndexParameters().Length > 0 Then Continue For
+                ' A record that reads itself keeps its connection string beside its columns.
+                If Prop.Name = "ConnectionString" Then Continue For
                 Dim PropType As Type = If(Nullable.GetUnderlyingType(Prop.PropertyType), Prop.PropertyType)
                 If Not (PropType.IsPrimitive OrElse PropType.IsEnum OrElse PropType Is GetType(String) OrElse PropType Is GetType(Date) _
                         OrElse PropType Is GetType(Decimal) OrElse PropType Is GetType(Byte()) OrElse PropType Is GetType(Object)) Then Continue For

@@ -1,4 +1,4 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+﻿Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace eBOOK.DataLayer
@@ -28,6 +28,11 @@ Namespace eBOOK.DataLayer
 
         Public Function FindBy(ByVal Field As CLS_TemplateFieldInfo) As List(Of CLS_TemplateFieldInfo)
             Return ModDataHelper.FindBy(ConnectionString, TableName, Field)
+        End Function
+
+        ''' <summary>The key fields matching the filter, as FindBy gives them (for the help lists).</summary>
+        Public Function SimpleHelp_FindBy(ByVal Field As CLS_TemplateFieldInfo) As List(Of CLS_TemplateFieldInfo)
+            Return FindBy(Field)
         End Function
     End Class
 End Namespace

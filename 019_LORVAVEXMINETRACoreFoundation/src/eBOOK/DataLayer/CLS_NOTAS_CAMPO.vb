@@ -1,4 +1,4 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+﻿Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 
 Namespace eBOOK.DataLayer
     ''' <summary>A note written on a field of a document (table NOTAS_CAMPO of the book database).</summary>
@@ -41,6 +41,10 @@ Namespace eBOOK.DataLayer
         ''' <summary>The notes matching every value of this one that differs from a new note's.</summary>
         Public Function FindBy() As CLS_NOTAS_CAMPO()
             Return ModDataHelper.FindBy(ConnectionString, TableName, Me).ToArray()
+        End Function
+
+        Public Shared Function FindBy(ByVal Note As CLS_NOTAS_CAMPO) As CLS_NOTAS_CAMPO()
+            Return Note.FindBy()
         End Function
     End Class
 End Namespace

@@ -1,4 +1,4 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+﻿Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace eBook.BusinessLayer
     ''' <summary>
@@ -42,15 +42,6 @@ Namespace eBook.BusinessLayer
             Me.Book = Book
             Me.Folder = Folder
             Me.Template = Template
-        End Sub
-    End Class
-
-    ''' <summary>A document of a book.</summary>
-    Public Class CLS_Book_Document
-        Public Property Book As CLS_BookInfo
-
-        Public Sub New(ByVal Book As CLS_BookInfo)
-            Me.Book = Book
         End Sub
     End Class
 End Namespace

@@ -369,7 +369,7 @@ Namespace eBook.BusinessLayer
                         If BookDb.TemplateId > 0 Then 'Solo si el libro tiene Plantilla
                             ' The template is checked only for books that already have one. The
                             ' stored template id is not passed in.
-                            Template.VerifyTemplateStruct(Me.ConnectionString, , True)
+                            Template.VerifyTemplateStruct(Me.ConnectionString, False, True)
                         End If
 
                         'Retornamos el codigo del libro dentro de la Base de Datos
@@ -380,7 +380,7 @@ Namespace eBook.BusinessLayer
                         BookCreated = True
                         'Creamos el libro con toda su estructura de Datos, 
 
-                        Return CreateBook(New CLS_BookStructure(VB.Kernel.UserId, Book, String.Empty, Template))
+                        Return CreateBook(New CLS_BookStructure(String.Empty, Book, String.Empty, Template))
 
                     End If
 

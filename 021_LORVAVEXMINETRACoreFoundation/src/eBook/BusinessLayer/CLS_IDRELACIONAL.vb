@@ -12,7 +12,7 @@ Namespace eBook.BusinessLayer
             Try
                 Dim _cve_bloq As Integer = cve_bloq
                 Dim _num_doc As Integer = num_doc
-                LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_IDRELACIONAL.GUARDAR_(_cve_bloq, _num_doc)
+                LORVAVEX.MINETRA.CoreFoundation.eBook.CLS_IDRELACIONAL.GUARDAR_(_cve_bloq, _num_doc)
             Catch ex As Exception
                 Console.WriteLine("Error en rutina " & ex.TargetSite.Name & ". Detalle :" & ex.Message)
             End Try
@@ -26,7 +26,7 @@ Namespace eBook.BusinessLayer
                 Dim _cve_bloq As Integer = cve_bloq
                 Dim _num_doc As Integer = num_doc
                 Dim _cve_enc As Integer = cve_enc
-                eBOOK.DataLayer.CLS_IDRELACIONAL.ACTUALIZAR_(_cve_bloq, _num_doc, _cve_enc)
+                LORVAVEX.MINETRA.CoreFoundation.eBook.CLS_IDRELACIONAL.ACTUALIZAR_(_cve_bloq, _num_doc, _cve_enc)
             Catch ex As Exception
                 Console.WriteLine("Error en rutina " & ex.TargetSite.Name & ". Detalle :" & ex.Message)
             End Try

@@ -576,7 +576,7 @@ Namespace eBook.BusinessLayer
 
         Public Function Save() As Integer
 
-            Return (Save(SystemConnectionString))
+            Return (Save(PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
         End Function
         Public Function Save(ByVal ConnString As String) As Integer
             Dim FieldType As String

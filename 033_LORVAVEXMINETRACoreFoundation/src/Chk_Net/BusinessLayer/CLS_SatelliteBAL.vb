@@ -153,7 +153,7 @@ Public Class CLS_SatelliteBAL
     Private Function RegistrarAviso(ProgramCode As String, AvisoEstandar As String, NumeroDeAviso As Integer) As Boolean
         Dim Bitacora As New CLS_Bitacora
 
-        Bitacora.PushBitacora(PROCNASA.GLOBAL.gUsuario, CLS_BitacoraInfo.eType.System, AvisoEstandar)
+        Bitacora.PushBitacora(PROCNASA.GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.System, AvisoEstandar)
         If (NumeroDeAviso <= 3) Then
             System.Windows.Forms.MessageBox.Show(String.Format("Su licencia de {0} expiró. Favor de contactar a su proveedor de licenciamiento. Solo se le avisará 3 veces antes de que sean deshabilitadas algunas funciones del sistema. Aviso {1} de 3.", ProgramCode, NumeroDeAviso))
         End If
