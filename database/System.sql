@@ -78,3 +78,67 @@ CREATE TABLE clmprocnasa_tipo_archivo (
     DELETEDITEM INT NOT NULL DEFAULT 0
 )
 GO
+
+-- CoreFoundation (CLS_LocalLicense, CLS_Conf_Bloq): the licence record the licence service grants, kept
+-- locally (empty: nothing is granted here, the licence checks stay in force), and the catalogue of
+-- the books (the tables of each book are created by the book itself).
+
+CREATE TABLE [LicenciaLocal] (
+    [FIELD01] INT NULL,
+    [FIELD02] INT NULL,
+    [FIELD03] INT NULL,
+    [FIELD04] INT NULL,
+    [FIELD05] NVARCHAR(MAX) NULL,
+    [FIELD06] DATETIME NULL,
+    [FIELD07] INT NULL,
+    [FIELD08] INT NULL,
+    [FIELD09] INT NULL,
+    [FIELD10] DATETIME NULL,
+    [FIELD11] INT NULL,
+    [FIELD12] NVARCHAR(MAX) NULL,
+    [FIELD13] BIT NULL,
+    [FIELD14] NVARCHAR(MAX) NULL,
+    [FIELD15] BIT NULL
+)
+GO
+
+CREATE TABLE [CONF_BLOQ] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Name] NVARCHAR(MAX) NULL,
+    [Description] NVARCHAR(MAX) NULL,
+    [TemplateId] INT NULL,
+    [CreateDate] DATETIME NULL,
+    [CloseDate] DATETIME NULL,
+    [InitialFolio] INT NULL,
+    [ActualFolio] INT NULL,
+    [Status] INT NULL,
+    [LastUser] NVARCHAR(MAX) NULL,
+    [LastModification] DATETIME NULL,
+    [Report1] NVARCHAR(MAX) NULL,
+    [Position] INT NULL,
+    [isMonthlyBook] BIT NULL,
+    [Report2] NVARCHAR(MAX) NULL,
+    [OptionalProcess] NVARCHAR(MAX) NULL,
+    [OptionalParameters] NVARCHAR(MAX) NULL,
+    [MandatoryProcess] NVARCHAR(MAX) NULL,
+    [MandatoryParameters] NVARCHAR(MAX) NULL,
+    [IsVirtualBook] BIT NULL,
+    [IsWorkSpace] BIT NULL,
+    [IsInternalBook] BIT NULL,
+    [IsExcelBook] BIT NULL,
+    [PartialName1] NVARCHAR(MAX) NULL,
+    [PartialName2] NVARCHAR(MAX) NULL,
+    [PartialName3] NVARCHAR(MAX) NULL,
+    [PartialName4] NVARCHAR(MAX) NULL,
+    [PartialName5] NVARCHAR(MAX) NULL,
+    [TaskList1] INT NULL,
+    [TaskList2] INT NULL,
+    [Folder] NVARCHAR(MAX) NULL,
+    [HeaderTableName] NVARCHAR(MAX) NULL,
+    [DetailTableName] NVARCHAR(MAX) NULL,
+    [IsForModule] BIT NULL,
+    [ModuleName] NVARCHAR(MAX) NULL,
+    [IdObjetoObligatorio] INT NULL
+)
+GO
+
