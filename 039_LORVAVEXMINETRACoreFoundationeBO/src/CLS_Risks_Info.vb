@@ -1,3 +1,4 @@
+Namespace eBOOK.EntityObjects.InternalBooks
 ''' <summary>
 ''' Propiedades de la clase CLS_Risks
 ''' </summary>
@@ -30,6 +31,10 @@ Public Class CLS_Risks_Info
         HIGH = 2
         <ComponentModel.Description("Crítico")>
         CRITICAL = 3
+        Low_Risk = LOW
+        Medium_Risk = MEDIUM
+        High_Risk = HIGH
+        Critical_Risk = CRITICAL
     End Enum
 #Enable Warning IDE1006 ' Estilos de nombres
 
@@ -77,3 +82,4 @@ Public Class CLS_Risks_Info
 
     End Class
 End Class
+End Namespace
