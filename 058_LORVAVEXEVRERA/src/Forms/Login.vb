@@ -49,7 +49,7 @@ Public Class Login
     End Property
 
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
-        If CLS_USUARIO.ExistUsuario_(txtLogin.Text, txtPassword.Text) Then
+        If UserExists(txtLogin.Text, txtPassword.Text) Then
             Dim mUsr As CLS_USUARIO = CLS_USUARIO.GetUsuaurioByLogin_(txtLogin.Text)
             mUsuario.ID = mUsr.ID
             mUsuario.Nombre = mUsr.Nombre
