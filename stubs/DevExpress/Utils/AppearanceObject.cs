@@ -28,6 +28,9 @@ namespace DevExpress.Utils
         public Color BackColor2 { get { return backColor2; } set { backColor2 = value; OnChanged(); } }
         public Color BorderColor { get { return borderColor; } set { borderColor = value; OnChanged(); } }
         public Image Image { get { return image; } set { image = value; OnChanged(); } }
+        FontStyle fontStyleDelta;
+        /// <summary>Styles added to the font the owner already has.</summary>
+        public FontStyle FontStyleDelta { get { return fontStyleDelta; } set { fontStyleDelta = value; OnChanged(); } }
         public System.Drawing.Drawing2D.LinearGradientMode GradientMode { get; set; }
         public TextOptions TextOptions { get { return textOptions; } }
         public AppearanceOptions Options { get { return options; } }
@@ -37,6 +40,7 @@ namespace DevExpress.Utils
         {
             if (control == null) return;
             if (font != null) control.Font = font;
+            if (fontStyleDelta != FontStyle.Regular) control.Font = new Font(control.Font, control.Font.Style | fontStyleDelta);
             if (!foreColor.IsEmpty) control.ForeColor = foreColor;
             if (!backColor.IsEmpty)
             {

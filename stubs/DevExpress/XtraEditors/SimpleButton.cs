@@ -13,13 +13,18 @@ namespace DevExpress.XtraEditors
         object imageList;
         int imageIndex = -1;
 
+        readonly SimpleButtonImageOptions imageOptions = new SimpleButtonImageOptions();
+
         public SimpleButton()
         {
             appearance.Changed += (s, e) => appearance.ApplyTo(this);
+            imageOptions.Changed += (s, e) => base.Image = imageOptions.Current;
             TextImageRelation = TextImageRelation.ImageBeforeText;
         }
 
         public AppearanceObject Appearance { get { return appearance; } }
+
+        public SimpleButtonImageOptions ImageOptions { get { return imageOptions; } }
 
         public new object ImageList
         {

@@ -25,6 +25,11 @@ namespace DevExpress.XtraLayout
 
         public ContentAlignment ControlAlignment { get; set; }
 
+        /// <summary>Side of the control the caption stands on.</summary>
+        public DevExpress.Utils.Locations TextLocation { get; set; }
+
+        public DevExpress.Utils.VertAlignment ContentVertAlignment { get; set; }
+
         internal override void Arrange(LayoutControl owner, Rectangle bounds, bool visible)
         {
             bool showText = visible && TextVisible && !string.IsNullOrEmpty(Text);
