@@ -3,12 +3,10 @@ using System;
 
 namespace DevExpress.XtraEditors
 {
-    /// <summary>A button that stays pressed: each click toggles Checked.</summary>
+    /// <summary>A button that stays pressed (Checked) until clicked again.</summary>
     public class CheckButton : SimpleButton
     {
         bool isChecked;
-
-        public event EventHandler CheckedChanged;
 
         public bool Checked
         {
@@ -22,9 +20,13 @@ namespace DevExpress.XtraEditors
             }
         }
 
+        public int GroupIndex { get; set; } = -1;
+
+        public event EventHandler CheckedChanged;
+
         protected override void OnClick(EventArgs e)
         {
-            Checked = !Checked;
+            Checked = !isChecked;
             base.OnClick(e);
         }
     }

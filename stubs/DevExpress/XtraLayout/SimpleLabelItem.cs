@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace DevExpress.XtraLayout
 {
-    /// <summary>A layout cell that only shows its text.</summary>
+    /// <summary>A layout cell that shows its Text.</summary>
     public class SimpleLabelItem : BaseLayoutItem
     {
         Label label;
@@ -16,10 +16,9 @@ namespace DevExpress.XtraLayout
                 label = new Label { AutoSize = false, TextAlign = ContentAlignment.MiddleLeft, BackColor = Color.Transparent };
                 owner.Controls.Add(label);
             }
-            label.Visible = visible;
-            if (!visible) return;
             label.Text = Text;
             AppearanceItemCaption.ApplyTo(label);
+            label.Visible = visible && TextVisible;
             label.Bounds = bounds;
         }
     }

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace DevExpress.XtraLayout
 {
-    /// <summary>A layout cell drawn as a thin line between other cells.</summary>
+    /// <summary>A line between layout cells.</summary>
     public class SimpleSeparator : BaseLayoutItem
     {
         Label line;
@@ -15,15 +15,13 @@ namespace DevExpress.XtraLayout
         {
             if (line == null)
             {
-                line = new Label { AutoSize = false, BorderStyle = BorderStyle.Fixed3D };
+                line = new Label { BorderStyle = BorderStyle.Fixed3D, AutoSize = false };
                 owner.Controls.Add(line);
             }
             line.Visible = visible;
-            if (!visible) return;
-            bool horizontal = bounds.Width >= bounds.Height;
-            line.Bounds = horizontal
-                ? new Rectangle(bounds.X, bounds.Y + bounds.Height / 2 - 1, bounds.Width, 2)
-                : new Rectangle(bounds.X + bounds.Width / 2 - 1, bounds.Y, 2, bounds.Height);
+            line.Bounds = bounds.Width >= bounds.Height
+                ? new Rectangle(bounds.X, bounds.Y + bounds.Height / 2, bounds.Width, 2)
+                : new Rectangle(bounds.X + bounds.Width / 2, bounds.Y, 2, bounds.Height);
         }
     }
 }
