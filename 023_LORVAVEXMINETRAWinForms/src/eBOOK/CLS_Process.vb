@@ -19,7 +19,7 @@ Public Class CLS_Process
                     Select Case ProcessInfo.MinetraOptionType
                         Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Session
                             Dim lCurSession As Integer = 0
-                            Dim vars As New CoreFoundation.eBook.CLS_SESS_VARS()
+                            Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
                             If Not ParameterValues Is Nothing Then
                                 If ParameterValues.Count > 0 Then
@@ -31,7 +31,7 @@ Public Class CLS_Process
                             xRes.ExecuteSubSet(CType(ProcessInfo.OptionTypeId, Integer), lCurSession, False)
                         Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Report
                             Dim lCurSession As Integer = 0
-                            Dim vars As New CoreFoundation.eBook.CLS_SESS_VARS()
+                            Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
                             If Not ParameterValues Is Nothing Then
                                 If ParameterValues.Count > 0 Then
@@ -72,7 +72,7 @@ Public Class CLS_Process
                             xRes.ExecuteIntegrador(CType(ProcessInfo.OptionTypeId, Integer), lIndice)
                         Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.StoredProcedure
                             Dim lCurSession As Integer = 0
-                            Dim vars As New CoreFoundation.eBook.CLS_SESS_VARS()
+                            Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
                             If Not ParameterValues Is Nothing Then
                                 If ParameterValues.Count > 0 Then
@@ -101,7 +101,7 @@ Public Class CLS_Process
                             xRes.ExecuteProcedure(CType(ProcessInfo.OptionTypeId, Integer), lCurSession)
                         Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Task
                             Dim lCurSession As Integer = 0
-                            Dim vars As New CoreFoundation.eBook.CLS_SESS_VARS()
+                            Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
                             If Not ParameterValues Is Nothing Then
                                 If ParameterValues.Count > 0 Then
@@ -154,7 +154,7 @@ Public Class CLS_Process
                         If ParameterValues.ContainsKey(StringTable.a(-680727718)) Then
 
                             Dim lSessId As Integer = CInt(ParameterValues.Item(StringTable.a(-680727718)))
-                            Dim oses As New CoreFoundation.eBook.CLS_SESS_VARS(CStr(lSessId))
+                            Dim oses As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS(CStr(lSessId))
                             If Not ParameterValues Is Nothing Then
                                 If ParameterValues.Count > 0 Then
                                     For liCount = 0 To ParameterValues.Count - 1

@@ -416,5 +416,37 @@ Namespace eBook.Forms
 
         End Sub
 
+        Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+        Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+        Friend WithEvents BuscarButton As DevExpress.XtraEditors.SimpleButton
+        Friend WithEvents ContextMenu2 As System.Windows.Forms.ContextMenu
+        Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+        Friend WithEvents mnuObservacion As System.Windows.Forms.MenuItem
+        Friend WithEvents FiltrarButton1 As DevExpress.XtraEditors.SimpleButton
+        Friend WithEvents Panel3 As System.Windows.Forms.Panel
+        Friend WithEvents LimpiarButton As DevExpress.XtraEditors.SimpleButton
+        Friend WithEvents btnNewItem As DevExpress.XtraEditors.SimpleButton
+        Friend WithEvents RibbonPage1 As DevExpress.XtraBars.Ribbon.RibbonPage
+        Friend WithEvents RibbonPageGroup1 As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+        Friend WithEvents ExportarBarButtonItem As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents ReordenarBarButtonItem As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents VerDetalleBarButtonItem As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents imprimirBarButtonItem As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents CerrarBarButtonItem As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents btnCerrarVigencia As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents btnReapertura As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents btnRevertirEjecucionBarButtonItem As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents btnConsultar As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents Panel4 As System.Windows.Forms.Panel
+        Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+        Friend WithEvents Label2 As System.Windows.Forms.Label
+        Friend WithEvents cmbMuni As System.Windows.Forms.ComboBox
+        Friend WithEvents Label1 As System.Windows.Forms.Label
+        Friend WithEvents GroupControl1 As DevExpress.XtraEditors.GroupControl
+        Friend WithEvents PB As XtraProgressControl
+        Friend WithEvents __CLS_DATAGRID_BOOKDETAIL As CLS_DATAGRID_BOOKDETAIL
+        Friend WithEvents SmallImageCollection As DevExpress.Utils.ImageCollection
+        Friend WithEvents btnCargarParcialmente As DevExpress.XtraBars.BarButtonItem
+        Friend WithEvents btnCargarTotalmente As DevExpress.XtraBars.BarButtonItem
     End Class
 End Namespace

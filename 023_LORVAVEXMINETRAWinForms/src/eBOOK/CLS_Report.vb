@@ -1,0 +1,76 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+
+Namespace eBOOK
+
+    ''' <summary>
+    ''' Runs the reports of the books.
+    ''' </summary>
+    Public Class CLS_Report
+
+        ''' <summary>
+        ''' Connection of the books database; the project's when empty.
+        ''' </summary>
+        Public Property connectionString As String = String.Empty
+
+        ''' <summary>
+        ''' Runs the report with the answers given, in the order of its questions, asking for the
+        ''' ones missing, and shows its rows. Returns the report's id, or 0 when the user cancels.
+        ''' </summary>
+        Public Function PerformReport(ByVal ReportId As Integer, ByVal Parameters As ArrayList, ByVal SessionId As Integer) As Integer
+            Dim reports As New CLS_ReportBAL()
+            If Not String.IsNullOrEmpty(connectionString) Then reports.ConnectionString = connectionString
+            Dim report As CLS_ReportInfo = reports.GetReport(ReportId)
+            If report Is Nothing OrElse report.Id <= 0 Then Throw New Exception(String.Format("No existe el informe {0}.", ReportId))
+
+            Dim status As Boolean
+            Dim answers As Hashtable = LoadReportAnswers(Nothing, reports.GetReportVariables(ReportId), Parameters, status)
+            If Not status Then Return 0
+
+            Dim rows As DataTable
+            If Not String.IsNullOrWhiteSpace(report.StoredProcedure) Then
+                rows = reports.GetReportTableFromStoredProcedure(report, answers)
+            Else
+                rows = reports.GetReportTable(report.SQLStatement, answers)
+            End If
+
+            Using viewer As New Form()
+                viewer.Text = report.Name
+                viewer.Size = New Size(800, 500)
+                viewer.StartPosition = FormStartPosition.CenterScreen
+                viewer.Controls.Add(New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .DataSource = rows})
+                viewer.ShowDialog()
+            End Using
+            Return report.Id
+        End Function
+
+        ''' <summary>
+        ''' The answers to a report's questions, keyed by the question's variable. Answers given
+        ''' in order fill the questions without asking; otherwise the user answers them. Status
+        ''' turns False when the user cancels.
+        ''' </summary>
+        Public Shared Function LoadReportAnswers(ByVal Owner As Form, ByVal Questions As List(Of CLS_ReportQuestionInfo), ByVal Answers As ArrayList, ByRef Status As Boolean) As Hashtable
+            Dim result As New Hashtable
+            Status = True
+            If Questions Is Nothing OrElse Questions.Count = 0 Then Return result
+
+            If Answers IsNot Nothing AndAlso Answers.Count >= Questions.Count Then
+                For index As Integer = 0 To Questions.Count - 1
+                    result(Questions(index).FilterName) = Answers(index)
+                Next
+                Return result
+            End If
+
+            Using dialog As New Forms.ReportQuestionsForm(Questions, Answers)
+                If dialog.ShowDialog(Owner) = DialogResult.OK Then
+                    result = dialog.Answers
+                Else
+                    Status = False
+                End If
+            End Using
+            Return result
+        End Function
+
+    End Class
+
+End Namespace
