@@ -30,6 +30,7 @@ namespace DevExpress.XtraGrid
             table.BorderStyle = System.Windows.Forms.BorderStyle.None;
             table.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             table.CurrentCellChanged += (s, e) => { var v = mainView as ColumnView; if (v != null) v.OnFocusChanged(); };
+            table.SelectionChanged += (s, e) => { var v = mainView as ColumnView; if (v != null) v.OnSelectionChanged(); };
             table.CellFormatting += (s, e) => { var v = mainView as GridView; if (v != null) v.FormatCell(e); };
             table.CellValueChanged += (s, e) =>
             {
@@ -102,6 +103,8 @@ namespace DevExpress.XtraGrid
         public XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new XtraEditors.Repository.RepositoryItemCollection();
 
         public bool UseEmbeddedNavigator { get; set; }
+        public object MenuManager { get; set; }
+        public GridLevelNode LevelTree { get; } = new GridLevelNode();
 
         void Rebind()
         {

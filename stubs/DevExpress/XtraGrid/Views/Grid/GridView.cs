@@ -30,9 +30,11 @@ namespace DevExpress.XtraGrid.Views.Grid
         public GridOptionsBehavior OptionsBehavior { get { return optionsBehavior; } }
         public GridOptionsSelection OptionsSelection { get { return optionsSelection; } }
         public GridOptionsPrint OptionsPrint { get { return optionsPrint; } }
+        public GridOptionsMenu OptionsMenu { get; } = new GridOptionsMenu();
         public GridViewAppearances Appearance { get { return appearance; } }
 
         public XtraEditors.Controls.BorderStyles BorderStyle { get; set; }
+        public GridGroupSummaryItemCollection GroupSummary { get; } = new GridGroupSummaryItemCollection();
 
         internal override bool AutoPopulate { get { return optionsBehavior.AutoPopulateColumns; } }
 
@@ -61,7 +63,16 @@ namespace DevExpress.XtraGrid.Views.Grid
             var column = t.Columns[e.ColumnIndex].Tag as GridColumn;
             if (column == null) return;
             object value = GetRowCellValue(e.RowIndex, column);
-            if (t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn)
+            if (t.Columns[e.ColumnIndex] is DataGridViewImageColumn)
+            {
+                var bytes = value as byte[];
+                if (bytes != null)
+                {
+                    try { e.Value = Image.FromStream(new System.IO.MemoryStream(bytes)); } catch (ArgumentException) { e.Value = null; }
+                    e.FormattingApplied = true;
+                }
+            }
+            else if (t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn)
             {
                 if (column.Unbound) { e.Value = value; e.FormattingApplied = true; }
             }
