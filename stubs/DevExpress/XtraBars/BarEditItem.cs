@@ -25,6 +25,9 @@ namespace DevExpress.XtraBars
         }
 
         public int EditWidth { get; set; } = 100;
+
+        /// <summary>Width of the editor in the bar.</summary>
+        public int Width { get { return EditWidth; } set { EditWidth = value; OnChanged(); } }
         public int EditHeight { get; set; }
 
         public event EventHandler EditValueChanged;

@@ -9,6 +9,8 @@ namespace DevExpress.XtraBars
     /// <summary>A command of a bar, menu or ribbon. The ToolStrip items that show it raise ItemClick when clicked.</summary>
     public class BarItem : Component
     {
+        public BarItemAppearances ItemAppearance { get; } = new BarItemAppearances();
+
         string caption = "";
         bool enabled = true;
         BarItemVisibility visibility = BarItemVisibility.Always;

@@ -9,6 +9,8 @@ namespace DevExpress.XtraBars
     /// StatusStrip for the status bar) in the dock control on its side, and raises ItemClick for clicked items.</summary>
     public class BarManager : Component, ISupportInitialize
     {
+        public XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new XtraEditors.Repository.RepositoryItemCollection();
+
         readonly BarItems items;
         readonly Bars bars;
         readonly BarDockControls dockControls = new BarDockControls();

@@ -45,6 +45,24 @@ namespace DevExpress.XtraEditors
             OnEditValueChanged();
         }
 
+        protected override void OnDoubleClick(EventArgs e)
+        {
+            base.OnDoubleClick(e);
+            properties.RaiseDoubleClick(this);
+        }
+
+        protected override void OnKeyDown(System.Windows.Forms.KeyEventArgs e)
+        {
+            base.OnKeyDown(e);
+            properties.RaiseKeyDown(this, e);
+        }
+
+        protected override void OnKeyPress(System.Windows.Forms.KeyPressEventArgs e)
+        {
+            base.OnKeyPress(e);
+            properties.RaiseKeyPress(this, e);
+        }
+
         protected override void OnClick(EventArgs e)
         {
             base.OnClick(e);

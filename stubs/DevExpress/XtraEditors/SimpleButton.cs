@@ -26,6 +26,11 @@ namespace DevExpress.XtraEditors
 
         public SimpleButtonImageOptions ImageOptions { get { return imageOptions; } }
 
+        static readonly ToolTip toolTips = new ToolTip();
+        string toolTip;
+
+        public string ToolTip { get { return toolTip; } set { toolTip = value; toolTips.SetToolTip(this, value); } }
+
         public new object ImageList
         {
             get { return imageList; }

@@ -11,6 +11,8 @@ namespace DevExpress.XtraBars.Ribbon
     /// ribbon's ItemClick.</summary>
     public class RibbonControl : Control, ISupportInitialize
     {
+        public XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new XtraEditors.Repository.RepositoryItemCollection();
+
         readonly BarItems items;
         readonly RibbonPageCollection pages;
         readonly RibbonPageCategoryCollection pageCategories;

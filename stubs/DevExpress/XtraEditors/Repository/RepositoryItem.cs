@@ -44,6 +44,14 @@ namespace DevExpress.XtraEditors.Repository
 
         internal void RaiseClick(object sender) { Click?.Invoke(sender, EventArgs.Empty); }
 
+        public event EventHandler DoubleClick;
+        public event System.Windows.Forms.KeyEventHandler KeyDown;
+        public event System.Windows.Forms.KeyPressEventHandler KeyPress;
+
+        internal void RaiseDoubleClick(object sender) { DoubleClick?.Invoke(sender, EventArgs.Empty); }
+        internal void RaiseKeyDown(object sender, System.Windows.Forms.KeyEventArgs e) { KeyDown?.Invoke(sender, e); }
+        internal void RaiseKeyPress(object sender, System.Windows.Forms.KeyPressEventArgs e) { KeyPress?.Invoke(sender, e); }
+
         internal void RaiseEditValueChanged(object sender) { EditValueChanged?.Invoke(sender, EventArgs.Empty); }
 
         public void BeginInit() { }
