@@ -1,0 +1,33 @@
+Namespace Common.Classes
+
+    ''' <summary>
+    ''' The file tasks of LORVAVEX.EVRERA's CLS_FileAccess, and the dialog that picks the files.
+    ''' </summary>
+    Public Class CLS_FileAccess
+        Inherits LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess
+
+        ''' <summary>
+        ''' The file the user picks, or an empty string when the user cancels.
+        ''' </summary>
+        Public Overloads Shared Function PerformOpenFileDialog(ByVal Title As String, ByVal Filter As String, ByVal DefaultExt As String) As String
+            Dim files() As String = PerformOpenFileDialog(Title, Filter, DefaultExt, False)
+            Return If(files.Length = 0, String.Empty, files(0))
+        End Function
+
+        ''' <summary>
+        ''' The files the user picks; none when the user cancels.
+        ''' </summary>
+        Public Overloads Shared Function PerformOpenFileDialog(ByVal Title As String, ByVal Filter As String, ByVal DefaultExt As String, ByVal Multiselect As Boolean) As String()
+            Using dialog As New OpenFileDialog()
+                dialog.Title = Title
+                If Not String.IsNullOrEmpty(Filter) Then dialog.Filter = Filter
+                If Not String.IsNullOrEmpty(DefaultExt) Then dialog.DefaultExt = DefaultExt.TrimStart("."c)
+                dialog.Multiselect = Multiselect
+                If dialog.ShowDialog() = DialogResult.OK Then Return dialog.FileNames
+            End Using
+            Return New String() {}
+        End Function
+
+    End Class
+
+End Namespace
