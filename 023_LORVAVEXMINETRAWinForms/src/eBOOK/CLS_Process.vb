@@ -13,11 +13,11 @@ Public Class CLS_Process
 
         If Not ProcessInfo Is Nothing Then
             Select Case ProcessInfo.ProcessType
-                Case CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.Minetra
+                Case CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.ElementoDeMinetra
                     Dim xIndice As Integer
                     Dim xRes As New CLS_eBookElement
                     Select Case ProcessInfo.MinetraOptionType
-                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Session
+                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Subconjunto
                             Dim lCurSession As Integer = 0
                             Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
@@ -29,7 +29,7 @@ Public Class CLS_Process
                                 End If
                             End If
                             xRes.ExecuteSubSet(CType(ProcessInfo.OptionTypeId, Integer), lCurSession, False)
-                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Report
+                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Reporte
                             Dim lCurSession As Integer = 0
                             Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
@@ -60,17 +60,17 @@ Public Class CLS_Process
                             xRes.ExecuteReport(CType(ProcessInfo.OptionTypeId, Integer), lCurSession)
                         Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Book
                             xRes.ExecuteBook(CType(ProcessInfo.OptionTypeId, Integer), ParameterValues)
-                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Visual
+                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Vista
                             xRes.ExecuteView(CType(ProcessInfo.OptionTypeId, Integer), ParameterValues)
-                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Dimension
+                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.CuboDeDatos
                             xRes.ExecuteCube(CType(ProcessInfo.OptionTypeId, Integer))
-                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Integrator
+                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Integrador
                             Dim lIndice As Integer = 0
                             For Each clave As String In ParameterValues.Keys
                                 lIndice = ParameterValues.Item(clave)
                             Next
                             xRes.ExecuteIntegrador(CType(ProcessInfo.OptionTypeId, Integer), lIndice)
-                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.StoredProcedure
+                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Procedimiento
                             Dim lCurSession As Integer = 0
                             Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
@@ -99,7 +99,7 @@ Public Class CLS_Process
                             Next
 
                             xRes.ExecuteProcedure(CType(ProcessInfo.OptionTypeId, Integer), lCurSession)
-                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.Task
+                        Case CoreFoundation.Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.ListaDeTareas
                             Dim lCurSession As Integer = 0
                             Dim vars As New CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS()
                             lCurSession = vars.getSessionId()
@@ -132,7 +132,7 @@ Public Class CLS_Process
 
                     End Select
 
-                Case CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.Executable
+                Case CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.Exe
                     lsAux = ProcessInfo.ExeParameters.Trim
                     'Iterar en los parámetros a reemplazar
                     lsAux = lsAux.Replace(StringTable.a(-680611919), [GLOBAL].gUsuario.Login)

@@ -1,5 +1,6 @@
 Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 
 Namespace eBOOK
 
