@@ -45,6 +45,38 @@ Namespace eBOOK
         End Function
 
         ''' <summary>
+        ''' Opens a Crystal report file with the values of its parameters, reading its tables
+        ''' through the connection given (the project's books database when none is given).
+        ''' </summary>
+        Public Shared Function LoadRPT(ByVal RptFilePath As String, Optional ByVal Parameters As Hashtable = Nothing, Optional ByVal ConnectionString As String = Nothing) As CrystalDecisions.CrystalReports.Engine.ReportDocument
+            Dim report As New CrystalDecisions.CrystalReports.Engine.ReportDocument()
+            report.Load(RptFilePath, CrystalDecisions.Shared.OpenReportMethod.OpenReportByTempCopy)
+
+            If String.IsNullOrEmpty(ConnectionString) AndAlso LORVAVEX.EVRERA.[GLOBAL].CONFIG IsNot Nothing Then ConnectionString = LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString
+            If Not String.IsNullOrEmpty(ConnectionString) Then
+                Dim connection As New System.Data.SqlClient.SqlConnectionStringBuilder(ConnectionString)
+                Dim logOn As New CrystalDecisions.Shared.TableLogOnInfo()
+                With logOn.ConnectionInfo
+                    .ServerName = connection.DataSource
+                    .DatabaseName = connection.InitialCatalog
+                    .IntegratedSecurity = connection.IntegratedSecurity
+                    .UserID = connection.UserID
+                    .Password = connection.Password
+                End With
+                For Each table As CrystalDecisions.CrystalReports.Engine.Table In report.Database.Tables
+                    table.ApplyLogOnInfo(logOn)
+                Next
+            End If
+
+            If Parameters IsNot Nothing Then
+                For Each parameter As DictionaryEntry In Parameters
+                    report.SetParameterValue(CStr(parameter.Key), parameter.Value)
+                Next
+            End If
+            Return report
+        End Function
+
+        ''' <summary>
         ''' The answers to a report's questions, keyed by the question's variable. Answers given
         ''' in order fill the questions without asking; otherwise the user answers them. Status
         ''' turns False when the user cancels.
