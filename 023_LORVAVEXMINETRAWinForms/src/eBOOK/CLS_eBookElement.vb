@@ -5,9 +5,9 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace eBOOK
 
     ''' <summary>
-    ''' Runs an element of the book engine named by an option or a process button: a report, a
-    ''' stored procedure, a task list, or one of the engine's screens (subset, book, view, cube,
-    ''' integrator). Those screens belong to the book engine, which this build does not include.
+    ''' Runs an element named by an option or a process button: a report, a stored procedure, a
+    ''' task list, a book's window, or a screen of the book engine (subset, view, cube,
+    ''' integrator), which this build does not include.
     ''' </summary>
     Public Class CLS_eBookElement
 
@@ -38,8 +38,14 @@ Namespace eBOOK
             Throw New NotSupportedException(EngineScreenMessage("subconjunto", SubSetId))
         End Function
 
+        ''' <summary>
+        ''' Opens the window of the book.
+        ''' </summary>
         Public Function ExecuteBook(ByVal BookId As Integer, ByVal ParameterValues As Hashtable) As Integer
-            Throw New NotSupportedException(EngineScreenMessage("libro", BookId))
+            Using bookWindow As New xEBC110014 With {.BookId = BookId}
+                bookWindow.ShowDialog()
+            End Using
+            Return BookId
         End Function
 
         Public Function ExecuteView(ByVal ViewId As Integer, ByVal ParameterValues As Hashtable) As Integer
