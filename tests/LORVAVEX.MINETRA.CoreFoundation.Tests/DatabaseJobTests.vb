@@ -63,4 +63,28 @@ Public Class DatabaseJobTests
         Assert.Equal(1, High.Rows.Count)
         Assert.True(Risks.RiskExists("R-001"))
     End Sub
+
+    ''' <summary>A document and its line added to a book's tables are numbered and stored together.</summary>
+    <Fact>
+    Public Sub BookDatasetStoresANewDocumentWithItsLine()
+        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(
+            "CREATE TABLE [UsoCFDI] ([Num_Doc] INT NOT NULL PRIMARY KEY, [Doc_Cve_Doc] INT NULL, [Dato_Id] INT NULL, [Bok_Cve_Bol] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, [Clave] NVARCHAR(10) NULL)", [GLOBAL].CONFIG.SystemConnectionString)
+        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(
+            "CREATE TABLE [UsoCFDI_DET] ([Num_Doc] INT NOT NULL, [Num_Lin] INT NOT NULL, [Doc_Cve_Doc] INT NULL, [Bok_Cve_Bol] INT NULL, [Regimen] NVARCHAR(10) NULL)", [GLOBAL].CONFIG.SystemConnectionString)
+        Dim Book As New eBook.EntityObjects.CLS_BookInfo With {.Name = "UsoCFDI", .HeaderTableName = "UsoCFDI", .DetailTableName = "UsoCFDI_DET"}
+        Book.Id = New eBOOK.DataLayer.CLS_Conf_Bloq().Insert(Book)
+
+        Dim Data As New eBook.BusinessLayer.CLS_BookDataset(Book.Id, "Num_Doc > 0", "", True)
+        Dim Header As DataRow = Data.HeaderTable.NewRow()
+        Header("Clave") = "G01" : Header("row_guid") = 1
+        Data.HeaderTable.Rows.Add(Header)
+        Dim Line As DataRow = Data.DetailsTable.NewRow()
+        Line("Regimen") = "601" : Line("parent_row_guid") = 1
+        Data.DetailsTable.Rows.Add(Line)
+        Data.Update()
+
+        Dim Read As New eBook.BusinessLayer.CLS_BookDataset("UsoCFDI", "Clave = 'G01'")
+        Assert.Equal(1, Read.HeaderTable.Rows.Count)
+        Assert.Equal("601", Read.DetailsTable.Rows.Cast(Of DataRow)().Single()("Regimen"))
+    End Sub
 End Class
