@@ -11,5 +11,20 @@ namespace DevExpress.Utils
             Add(item);
             return item;
         }
+
+        public ToolTipTitleItem AddTitle(string text)
+        {
+            var item = new ToolTipTitleItem { Text = text };
+            Add(item);
+            return item;
+        }
+
+        public ToolTipSeparatorItem AddSeparator()
+        {
+            var item = new ToolTipSeparatorItem();
+            Add(item);
+            return item;
+        }
+
     }
 }

@@ -36,5 +36,7 @@ namespace DevExpress.XtraBars
 
         public BarItemLink AddItem(BarItem item) { return itemLinks.Add(item); }
         public void AddItems(BarItem[] items) { itemLinks.AddRange(items); }
+        public BarCanDockStyle CanDockStyle { get; set; } = BarCanDockStyle.All;
+
     }
 }

@@ -67,5 +67,22 @@ namespace DevExpress.XtraBars
         internal RibbonControl Ribbon { get; set; }
 
         internal bool Shown { get { return visibility == BarItemVisibility.Always || visibility == BarItemVisibility.OnlyInRuntime; } }
+
+        public bool AllowRightClickInMenu { get; set; } = true;
+
+        /// <summary>The links that show this item in the owner's groups, bars and menus.</summary>
+        public System.Collections.Generic.List<BarItemLink> Links
+        {
+            get
+            {
+                var list = new System.Collections.Generic.List<BarItemLink>();
+                if (Ribbon != null)
+                    foreach (var page in Ribbon.Pages) foreach (var g in page.Groups) foreach (BarItemLink l in g.ItemLinks) if (l.Item == this) list.Add(l);
+                if (Manager != null)
+                    foreach (var bar in Manager.Bars) foreach (BarItemLink l in bar.ItemLinks) if (l.Item == this) list.Add(l);
+                return list;
+            }
+        }
+
     }
 }

@@ -17,5 +17,8 @@ namespace DevExpress.XtraBars
         public bool AllowGlyphSkinning { get; set; }
         public DevExpress.Utils.Svg.SvgImage SvgImage { get; set; }
 
+        public string ImageUri { get; set; }
+        public int DisabledLargeImageIndex { get; set; } = -1;
+
     }
 }

@@ -3,5 +3,7 @@ namespace DevExpress.XtraBars
 {
     public class BarLargeButtonItem : BarButtonItem
     {
+        public int LargeImageIndexHot { get; set; } = -1;
+
     }
 }

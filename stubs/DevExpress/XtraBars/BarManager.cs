@@ -75,5 +75,10 @@ namespace DevExpress.XtraBars
             if (initializing > 0) initializing--;
             Build();
         }
+        public bool TransparentEditorsMode { get; set; }
+        public DevExpress.XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new DevExpress.XtraEditors.Repository.RepositoryItemCollection();
+        public bool UseAltKeyForMenu { get; set; } = true;
+        public bool UseF10KeyForMenu { get; set; } = true;
+
     }
 }

@@ -65,6 +65,24 @@ namespace DevExpress.XtraEditors
             properties.RaiseClick(this);
         }
 
+        protected override void OnDoubleClick(EventArgs e)
+        {
+            base.OnDoubleClick(e);
+            properties.RaiseDoubleClick(this);
+        }
+
+        protected override void OnKeyDown(System.Windows.Forms.KeyEventArgs e)
+        {
+            base.OnKeyDown(e);
+            properties.RaiseKeyDown(this, e);
+        }
+
+        protected override void OnKeyPress(System.Windows.Forms.KeyPressEventArgs e)
+        {
+            base.OnKeyPress(e);
+            properties.RaiseKeyPress(this, e);
+        }
+
         protected virtual void OnEditValueChanged()
         {
             base.OnTextChanged(EventArgs.Empty);
@@ -93,7 +111,8 @@ namespace DevExpress.XtraEditors
                 FormatEditValue(this, e);
                 if (e.Handled) return Convert.ToString(e.Value);
             }
-            return value == null || value is DBNull ? "" : Convert.ToString(value);
+            if (value == null || value is DBNull) return "";
+            return string.IsNullOrEmpty(properties.DisplayFormat.FormatString) ? Convert.ToString(value) : properties.DisplayFormat.GetDisplayText(value);
         }
 
         public override string Text

@@ -16,6 +16,7 @@ namespace DevExpress.XtraEditors
             {
                 SetValueFromUser(box.Checked ? Properties.ValueChecked : Properties.ValueUnchecked);
                 CheckedChanged?.Invoke(this, EventArgs.Empty);
+                Properties.RaiseCheckedChanged(this);
             };
             Host(box);
             base.EditValue = false;

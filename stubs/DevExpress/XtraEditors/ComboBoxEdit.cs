@@ -82,5 +82,32 @@ namespace DevExpress.XtraEditors
             finally { filling = false; }
             ShowValue();
         }
+
+        ListBoxDrawItemEventHandler drawItem;
+
+        /// <summary>Handlers draw the drop-down items themselves.</summary>
+        public event ListBoxDrawItemEventHandler DrawItem
+        {
+            add
+            {
+                drawItem += value;
+                combo.DrawMode = DrawMode.OwnerDrawFixed;
+                combo.DrawItem -= DrawComboItem;
+                combo.DrawItem += DrawComboItem;
+            }
+            remove { drawItem -= value; }
+        }
+
+        void DrawComboItem(object sender, DrawItemEventArgs e)
+        {
+            if (e.Index < 0) return;
+            var look = new DevExpress.Utils.AppearanceObject { ForeColor = e.ForeColor, BackColor = e.BackColor, Font = e.Font };
+            var args = new ListBoxDrawItemEventArgs(e.Graphics, e.Bounds, e.Index, combo.Items[e.Index], look);
+            if (drawItem != null) drawItem(this, args);
+            if (args.Handled) return;
+            e.DrawBackground();
+            TextRenderer.DrawText(e.Graphics, Convert.ToString(combo.Items[e.Index]), look.Font ?? e.Font, e.Bounds, look.ForeColor, TextFormatFlags.Left | TextFormatFlags.VerticalCenter);
+        }
+
     }
 }

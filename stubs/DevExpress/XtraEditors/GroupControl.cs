@@ -21,5 +21,8 @@ namespace DevExpress.XtraEditors
         public Controls.BorderStyles BorderStyle { get; set; }
         public ToolTipController ToolTipController { get; set; }
 
+        public GroupStyle GroupStyle { get; set; }
+        public GroupCaptionImageOptions CaptionImageOptions { get; } = new GroupCaptionImageOptions();
+
     }
 }

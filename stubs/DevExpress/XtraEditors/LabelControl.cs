@@ -55,5 +55,21 @@ namespace DevExpress.XtraEditors
             if (autoSizeMode == LabelAutoSizeMode.Vertical) Size = new Size(Width, TextRenderer.MeasureText(Text ?? "", Font, new Size(Width, int.MaxValue), TextFormatFlags.WordBreak).Height);
             else Size = s;
         }
+
+        bool lineVisible;
+
+        /// <summary>Draws a line beside the text (LineLocation says where).</summary>
+        public bool LineVisible { get { return lineVisible; } set { lineVisible = value; Invalidate(); } }
+        public LineLocation LineLocation { get; set; }
+
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            if (!lineVisible) return;
+            int y = LineLocation == LineLocation.Top ? 0 : LineLocation == LineLocation.Bottom ? Height - 1 : Height / 2;
+            int x = LineLocation == LineLocation.Top || LineLocation == LineLocation.Bottom ? 0 : TextRenderer.MeasureText(Text ?? "", Font).Width + 4;
+            using (var pen = new Pen(SystemColors.ControlDark)) e.Graphics.DrawLine(pen, x, y, Width, y);
+        }
+
     }
 }

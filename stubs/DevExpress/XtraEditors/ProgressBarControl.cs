@@ -34,5 +34,8 @@ namespace DevExpress.XtraEditors
             Bar.Step = Properties.Step;
             ShowValue();
         }
+
+        public void Increment(int value) { Position = Math.Min(Properties.Maximum, Position + value); }
+
     }
 }

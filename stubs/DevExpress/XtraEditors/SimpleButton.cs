@@ -62,5 +62,14 @@ namespace DevExpress.XtraEditors
 
         public SuperToolTip SuperTip { get; set; }
 
+
+        public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
+        public ImageLocation ImageLocation { get; set; }
+
+        static readonly ToolTip toolTips = new ToolTip();
+        string toolTip;
+
+        public string ToolTip { get { return toolTip; } set { toolTip = value; toolTips.SetToolTip(this, value); } }
+
     }
 }

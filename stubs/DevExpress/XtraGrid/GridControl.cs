@@ -55,7 +55,7 @@ namespace DevExpress.XtraGrid
             };
             table.Click += (s, e) => { OnClick(e); if (mainView != null) mainView.RaiseClick(e); };
             table.DoubleClick += (s, e) => { OnDoubleClick(e); if (mainView != null) mainView.RaiseDoubleClick(e); };
-            table.KeyDown += (s, e) => { OnKeyDown(e); if (mainView != null) mainView.RaiseKeyDown(e); };
+            table.KeyDown += (s, e) => { ProcessGridKey?.Invoke(this, e); if (e.Handled) return; OnKeyDown(e); if (mainView != null) mainView.RaiseKeyDown(e); };
             table.KeyUp += (s, e) => { OnKeyUp(e); if (mainView != null) mainView.RaiseKeyUp(e); };
             table.KeyPress += (s, e) => { OnKeyPress(e); if (mainView != null) mainView.RaiseKeyPress(e); };
             table.MouseDown += (s, e) => { OnMouseDown(e); if (mainView != null) mainView.RaiseMouseDown(e); };
@@ -224,5 +224,13 @@ namespace DevExpress.XtraGrid
             if (initializing > 0) initializing--;
             Rebind();
         }
+
+        public ControlNavigator EmbeddedNavigator { get; } = new ControlNavigator();
+
+        public void ShowRibbonPrintPreview() { ShowPrintPreview(); }
+
+        /// <summary>Raised for keys pressed in the grid before it handles them.</summary>
+        public event KeyEventHandler ProcessGridKey;
+
     }
 }

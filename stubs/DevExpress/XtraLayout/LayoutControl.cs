@@ -67,5 +67,11 @@ namespace DevExpress.XtraLayout
             return g;
         }
 
+
+        public OptionsFocus OptionsFocus { get; } = new OptionsFocus();
+
+        public void BeginUpdate() { BeginInit(); }
+        public void EndUpdate() { EndInit(); }
+
     }
 }

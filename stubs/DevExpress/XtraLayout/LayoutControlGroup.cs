@@ -86,5 +86,9 @@ namespace DevExpress.XtraLayout
                 item.Arrange(owner, r, visible && item.Visible);
             }
         }
+
+        public DevExpress.Utils.AppearanceObject AppearanceGroup { get; } = new DevExpress.Utils.AppearanceObject();
+        public OptionsItemText OptionsItemText { get; } = new OptionsItemText();
+
     }
 }

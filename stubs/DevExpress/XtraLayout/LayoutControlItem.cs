@@ -77,5 +77,10 @@ namespace DevExpress.XtraLayout
 
         public DevExpress.Utils.VertAlignment ContentVertAlignment { get; set; }
 
+
+        public bool TrimClientAreaToControl { get; set; } = true;
+        public bool FillControlToClientArea { get; set; } = true;
+        public LayoutItemImageOptions ImageOptions { get; } = new LayoutItemImageOptions();
+
     }
 }

@@ -12,5 +12,9 @@ namespace DevExpress.XtraNavBar
         public NavBarItem Item { get; private set; }
         public NavBarGroup Group { get; internal set; }
         public string Caption { get { return Item == null ? "" : Item.Caption; } }
+
+        /// <summary>Raises the item's LinkClicked for this link.</summary>
+        public void PerformClick() { if (Item != null) Item.RaiseLinkClicked(this); }
+
     }
 }

@@ -16,5 +16,16 @@ namespace DevExpress.XtraPivotGrid
         public int ColumnIndex { get { return cell.ColumnIndex; } }
 
         public PivotDrillDownDataSource CreateDrillDownDataSource() { return cell.Owner.DrillDown(cell); }
+
+        /// <summary>The innermost row field of the grid.</summary>
+        public PivotGridField RowField { get { return cell.Owner.LastRowField; } }
+
+
+        /// <summary>The value of a field for this cell (read from its first record).</summary>
+        public object GetFieldValue(PivotGridField field)
+        {
+            return field == null || cell.Records == null || cell.Records.Count == 0 ? null : XtraEditors.ListSource.Field(cell.Records[0], field.FieldName);
+        }
+
     }
 }

@@ -12,5 +12,12 @@ namespace DevExpress.XtraPivotGrid
             var c = owner.FocusedCell();
             return c == null ? null : new PivotCellEventArgs(c);
         }
+
+        /// <summary>The column and row of the focused cell.</summary>
+        public System.Drawing.Point FocusedCell
+        {
+            get { var c = owner.FocusedCell(); return c == null ? new System.Drawing.Point(-1, -1) : new System.Drawing.Point(c.ColumnIndex, c.RowIndex); }
+        }
+
     }
 }

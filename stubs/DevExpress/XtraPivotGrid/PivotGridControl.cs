@@ -59,6 +59,37 @@ namespace DevExpress.XtraPivotGrid
         public event PivotCellEventHandler CellClick;
         public event EventHandler FocusedCellChanged;
         public event PivotFieldDisplayTextEventHandler FieldValueDisplayText;
+        public event PivotCellValueEventHandler CustomCellValue;
+
+        List<List<object>> shownRows = new List<List<object>>(), shownColumns = new List<List<object>>();
+
+        internal PivotGridField LastRowField { get; private set; }
+
+        public object MenuManager { get; set; }
+
+        /// <summary>The value of a row or column field at an index of the shown rows or columns.</summary>
+        public object GetFieldValue(PivotGridField field, int lastLevelIndex)
+        {
+            if (field == null) return null;
+            var list = field.Area == PivotArea.ColumnArea ? shownColumns : shownRows;
+            return lastLevelIndex >= 0 && lastLevelIndex < list.Count && list[lastLevelIndex].Count > 0 ? XtraEditors.ListSource.Field(list[lastLevelIndex][0], field.FieldName) : null;
+        }
+
+        void Shown(out List<string> headers, out List<object[]> rows)
+        {
+            headers = new List<string>();
+            foreach (DataGridViewColumn c in table.Columns) headers.Add(c.HeaderText);
+            rows = new List<object[]>();
+            foreach (DataGridViewRow r in table.Rows)
+            {
+                var cells = new object[table.Columns.Count];
+                for (int i = 0; i < cells.Length; i++) cells[i] = r.Cells[i].FormattedValue;
+                rows.Add(cells);
+            }
+        }
+
+        public void ExportToXlsx(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); Export.TableWriter.Write(h, r, filePath, "xlsx"); }
+        public void ExportToXls(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); Export.TableWriter.Write(h, r, filePath, "xls"); }
         public event PivotCustomAppearanceEventHandler CustomAppearance;
 
         public PivotGridGroupCollection Groups { get; } = new PivotGridGroupCollection();
@@ -146,6 +177,7 @@ namespace DevExpress.XtraPivotGrid
             };
             var rowGroups = rowFields.Count > 0 ? groups(rowFields) : new List<List<object>> { records };
             var colGroups = colFields.Count > 0 ? groups(colFields) : new List<List<object>> { records };
+            shownRows = rowGroups; shownColumns = colGroups; LastRowField = rowFields.LastOrDefault();
             bool rowTotal = OptionsView.ShowRowGrandTotals && rowFields.Count > 0;
             bool colTotal = OptionsView.ShowColumnGrandTotals && colFields.Count > 0;
 
@@ -183,6 +215,12 @@ namespace DevExpress.XtraPivotGrid
                     var inCell = colDefs[c].Item3 ? rowRecords : rowRecords.Intersect(colDefs[c].Item1).ToList();
                     var cell = new Cell { Owner = this, DataField = colDefs[c].Item2, Records = inCell, RowIndex = r, ColumnIndex = c, Total = totalRow || colDefs[c].Item3 };
                     cell.Value = inCell.Count == 0 ? null : Summary(cell.DataField, inCell);
+                    if (CustomCellValue != null)
+                    {
+                        var args = new PivotCellValueEventArgs(cell);
+                        CustomCellValue(this, args);
+                        cell.Value = args.Value;
+                    }
                     cells[r, rowFields.Count + c] = cell;
                     values[rowFields.Count + c] = cell.Value;
                 }
@@ -243,15 +281,8 @@ namespace DevExpress.XtraPivotGrid
         /// <summary>Previews the shown cross-tab as printed text.</summary>
         public void ShowPrintPreview()
         {
-            var headers = new List<string>();
-            foreach (DataGridViewColumn c in table.Columns) headers.Add(c.HeaderText);
-            var rows = new List<object[]>();
-            foreach (DataGridViewRow r in table.Rows)
-            {
-                var cells = new object[table.Columns.Count];
-                for (int i = 0; i < cells.Length; i++) cells[i] = r.Cells[i].FormattedValue;
-                rows.Add(cells);
-            }
+            List<string> headers; List<object[]> rows;
+            Shown(out headers, out rows);
             XtraPrinting.TablePrinter.Preview(Text, headers, rows);
         }
 

@@ -39,5 +39,9 @@ namespace DevExpress.XtraPivotGrid
         public FormatInfo TotalCellFormat { get; } = new FormatInfo();
         public FormatInfo ValueFormat { get; } = new FormatInfo();
         public FormatInfo TotalValueFormat { get; } = new FormatInfo();
+
+        public DevExpress.Data.PivotGrid.PivotSummaryDisplayType SummaryDisplayType { get; set; }
+        public PivotGridFieldSortBySummaryInfo SortBySummaryInfo { get; } = new PivotGridFieldSortBySummaryInfo();
+
     }
 }

@@ -7,5 +7,7 @@ namespace DevExpress.XtraPivotGrid
         public bool ProvideRowGrandTotals { get; set; }
         public bool ProvideDataByColumns { get; set; } = true;
         public bool SelectionOnly { get; set; } = true;
+        public PivotChartFieldValuesProvideMode FieldValuesProvideMode { get; set; }
+
     }
 }

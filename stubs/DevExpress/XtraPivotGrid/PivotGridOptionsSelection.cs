@@ -5,5 +5,7 @@ namespace DevExpress.XtraPivotGrid
     {
         public bool EnableAppearanceFocusedCell { get; set; } = true;
         public int MaxHeight { get; set; }
+        public bool MultiSelect { get; set; } = true;
+
     }
 }

@@ -11,5 +11,11 @@ namespace DevExpress.XtraPivotGrid
         public bool ShowTotalsForSingleValues { get; set; }
         public bool ShowGrandTotalsForSingleValues { get; set; }
         public bool ShowFilterHeaders { get; set; } = true;
+        public bool ShowRowHeaders { get; set; } = true;
+        public bool ShowColumnHeaders { get; set; } = true;
+        public bool ShowDataHeaders { get; set; } = true;
+        public bool ShowRowGrandTotalHeader { get; set; } = true;
+        public bool ShowColumnGrandTotalHeader { get; set; } = true;
+
     }
 }

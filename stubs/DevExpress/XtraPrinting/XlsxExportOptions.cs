@@ -9,5 +9,7 @@ namespace DevExpress.XtraPrinting
         public TextExportMode TextExportMode { get; set; }
         public XlsxExportMode ExportMode { get; set; }
         public string SheetName { get; set; }
+        public bool ShowGridLines { get; set; } = true;
+
     }
 }

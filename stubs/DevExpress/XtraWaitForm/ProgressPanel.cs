@@ -39,5 +39,7 @@ namespace DevExpress.XtraWaitForm
         public IStyleController StyleController { get; set; }
         public string Caption { get { return caption.Text; } set { caption.Text = value; } }
         public string Description { get { return description.Text; } set { description.Text = value; } }
+        public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
+
     }
 }

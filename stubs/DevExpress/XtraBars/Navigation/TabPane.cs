@@ -69,5 +69,8 @@ namespace DevExpress.XtraBars.Navigation
 
         public void BeginInit() { }
         public void EndInit() { Build(); }
+
+        public DevExpress.Utils.AppearanceObject Appearance { get; } = new DevExpress.Utils.AppearanceObject();
+
     }
 }

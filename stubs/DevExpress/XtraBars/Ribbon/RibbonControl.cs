@@ -143,5 +143,20 @@ namespace DevExpress.XtraBars.Ribbon
             if (initializing > 0) initializing--;
             Build();
         }
+
+        readonly System.Collections.Generic.Dictionary<Control, PopupMenu> contextMenus = new System.Collections.Generic.Dictionary<Control, PopupMenu>();
+
+        /// <summary>Shows the menu when the control is right-clicked.</summary>
+        public void SetPopupContextMenu(Control control, PopupMenu menu)
+        {
+            if (control == null) return;
+            if (!contextMenus.ContainsKey(control)) control.MouseUp += (s, e) =>
+            {
+                PopupMenu m;
+                if (e.Button == MouseButtons.Right && contextMenus.TryGetValue(control, out m) && m != null) m.ShowPopup(control.PointToScreen(e.Location));
+            };
+            contextMenus[control] = menu;
+        }
+
     }
 }

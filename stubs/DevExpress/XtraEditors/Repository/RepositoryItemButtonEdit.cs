@@ -21,5 +21,7 @@ namespace DevExpress.XtraEditors.Repository
 
         public DevExpress.XtraEditors.Controls.TextEditStyles TextEditStyle { get; set; }
 
+        public DevExpress.XtraEditors.Controls.BorderStyles ButtonsStyle { get; set; }
+
     }
 }

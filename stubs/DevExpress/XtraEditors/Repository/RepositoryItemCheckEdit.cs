@@ -23,5 +23,9 @@ namespace DevExpress.XtraEditors.Repository
         public object ValueGrayed { get { return valueGrayed; } set { valueGrayed = value; Refresh(); } }
         public bool AutoWidth { get; set; }
 
+        public event System.EventHandler CheckedChanged;
+
+        internal void RaiseCheckedChanged(object sender) { CheckedChanged?.Invoke(sender, System.EventArgs.Empty); }
+
     }
 }

@@ -16,5 +16,11 @@ namespace DevExpress.XtraEditors.Repository
         public int DropDownRows { get; set; } = 7;
         public bool NullValuePromptShowForEmptyValue { get; set; }
 
+        public bool Sorted { get; set; }
+        public bool AutoComplete { get; set; } = true;
+        public DevExpress.Utils.DefaultBoolean AllowNullInput { get; set; }
+        public bool AllowFocused { get; set; } = true;
+        public DevExpress.Utils.AppearanceObject AppearanceDropDown { get; } = new DevExpress.Utils.AppearanceObject();
+
     }
 }

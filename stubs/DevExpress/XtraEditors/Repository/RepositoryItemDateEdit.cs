@@ -16,5 +16,10 @@ namespace DevExpress.XtraEditors.Repository
         public DateTime MaxValue { get { return maxValue; } set { maxValue = value; Refresh(); } }
         public RepositoryItemTimeEdit VistaTimeProperties { get; } = new RepositoryItemTimeEdit();
 
+        public DevExpress.XtraEditors.VistaCalendarViewStyle VistaCalendarViewStyle { get; set; }
+        public object NullDate { get; set; }
+        public DevExpress.Utils.DefaultBoolean AllowNullInput { get; set; }
+        public DevExpress.Utils.DefaultBoolean AllowDropDownWhenReadOnly { get; set; }
+
     }
 }

@@ -11,8 +11,8 @@ namespace DevExpress.XtraEditors.Repository
         CharacterCasing characterCasing;
 
         public DevExpress.XtraEditors.Mask.MaskProperties Mask { get; } = new DevExpress.XtraEditors.Mask.MaskProperties();
-        public DevExpress.Utils.FormatInfo DisplayFormat { get; } = new DevExpress.Utils.FormatInfo();
-        public DevExpress.Utils.FormatInfo EditFormat { get; } = new DevExpress.Utils.FormatInfo();
+        public string NullValuePrompt { get; set; }
+        public bool NullValuePromptShowForEmptyValue { get; set; }
         public int MaxLength { get { return maxLength; } set { maxLength = value; Refresh(); } }
         public char PasswordChar { get { return passwordChar; } set { passwordChar = value; Refresh(); } }
         public bool UseSystemPasswordChar { get { return useSystemPasswordChar; } set { useSystemPasswordChar = value; Refresh(); } }

@@ -1,4 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraGrid.Columns.GridColumn, written from this project's callers.
+using System;
 using System.ComponentModel;
 using DevExpress.Utils;
 using DevExpress.XtraEditors.Repository;
@@ -107,6 +108,17 @@ namespace DevExpress.XtraGrid.Columns
                 g.SortInfo.ClearAndAddRange(value == DevExpress.Data.ColumnSortOrder.None ? new GridColumnSortInfo[0] : new[] { new GridColumnSortInfo(this, value) });
             }
         }
+
+
+        public int GroupIndex { get; set; } = -1;
+        public DevExpress.XtraGrid.ColumnGroupInterval GroupInterval { get; set; }
+        public DevExpress.Utils.FormatInfo GroupFormat { get; } = new DevExpress.Utils.FormatInfo();
+        public string FieldNameSortGroup { get; set; }
+        public Type ColumnType { get { var g = View; var p = g == null ? null : XtraEditors.ListSource.FieldsOf(g.Source.List).Find(fieldName, true); return p == null ? typeof(object) : p.PropertyType; } }
+
+        /// <summary>Grouping is not shown by the stand-in: grouping by a column keeps its index only.</summary>
+        public void Group() { GroupIndex = 0; }
+        public void UnGroup() { GroupIndex = -1; }
 
     }
 }

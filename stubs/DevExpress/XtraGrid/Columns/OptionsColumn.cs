@@ -15,5 +15,9 @@ namespace DevExpress.XtraGrid.Columns
         public bool AllowShowHide { get; set; } = true;
         public bool ShowCaption { get; set; } = true;
 
+        public bool AllowMerge { get; set; } = true;
+        public bool AllowIncrementalSearch { get; set; } = true;
+        public bool AllowGroup { get; set; } = true;
+
     }
 }

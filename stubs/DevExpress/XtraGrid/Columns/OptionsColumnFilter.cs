@@ -6,5 +6,11 @@ namespace DevExpress.XtraGrid.Columns
         public AutoFilterCondition AutoFilterCondition { get; set; }
         public bool AllowFilter { get; set; } = true;
         public bool AllowAutoFilter { get; set; } = true;
+        public bool ImmediateUpdatePopupDateFilterOnDateChange { get; set; }
+        public bool ImmediateUpdatePopupDateFilterOnCheck { get; set; }
+        public bool ImmediateUpdateAutoFilter { get; set; } = true;
+        public bool FilterBySortField { get; set; }
+        public bool AllowFilterModeChanging { get; set; }
+
     }
 }

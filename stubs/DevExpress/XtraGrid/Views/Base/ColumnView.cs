@@ -248,6 +248,8 @@ namespace DevExpress.XtraGrid.Views.Base
                 object row = look.GetDataSourceRowByKeyValue(value);
                 text = row == null ? "" : look.DisplayOf(row);
             }
+            else if (column.ColumnEdit != null && string.IsNullOrEmpty(column.DisplayFormat.FormatString) && !string.IsNullOrEmpty(column.ColumnEdit.DisplayFormat.FormatString))
+                text = column.ColumnEdit.DisplayFormat.GetDisplayText(value);
             else text = column.DisplayFormat.GetDisplayText(value);
             var e = new CustomColumnDisplayTextEventArgs(GetDataSourceRowIndex(rowHandle), column, value, text);
             CustomColumnDisplayText?.Invoke(this, e);

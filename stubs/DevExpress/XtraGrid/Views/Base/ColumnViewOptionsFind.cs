@@ -11,5 +11,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool AllowFindPanel { get; set; } = true;
         public bool ShowCloseButton { get; set; } = true;
         public string FindNullPrompt { get; set; }
+        public DevExpress.XtraEditors.FindMode FindMode { get; set; }
+
     }
 }

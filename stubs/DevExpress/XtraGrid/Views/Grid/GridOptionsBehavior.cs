@@ -12,5 +12,9 @@ namespace DevExpress.XtraGrid.Views.Grid
         public DevExpress.Utils.DefaultBoolean AllowAddRows { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public DevExpress.Utils.DefaultBoolean AllowDeleteRows { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
 
+        public bool CopyToClipboardWithColumnHeaders { get; set; } = true;
+        public bool AutoExpandAllGroups { get; set; }
+        public bool AlignGroupSummaryInGroupRow { get; set; }
+
     }
 }

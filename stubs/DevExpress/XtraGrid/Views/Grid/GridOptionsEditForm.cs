@@ -6,5 +6,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public int FormCaptionFormat { get; set; }
         public int EditFormColumnCount { get; set; } = 3;
 
+        public EditFormModifiedAction ActionOnModifiedRowChange { get; set; }
+
     }
 }

@@ -12,5 +12,14 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool PrintDetails { get; set; }
         public bool PrintFilterInfo { get; set; }
 
+        public bool ShowPrintExportProgress { get; set; } = true;
+        public string RtfReportHeader { get; set; }
+        public bool PrintVertLines { get; set; } = true;
+        public bool PrintHorzLines { get; set; } = true;
+        public bool PrintPreview { get; set; }
+        public bool PrintGroupFooter { get; set; } = true;
+        public bool EnableAppearanceOddRow { get; set; }
+        public bool EnableAppearanceEvenRow { get; set; }
+
     }
 }

@@ -22,5 +22,10 @@ namespace DevExpress.XtraGrid.Views.Grid
         public GroupFooterShowMode GroupFooterShowMode { get; set; }
         public DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum ShowButtonMode { get; set; }
 
+        public DevExpress.Utils.DefaultBoolean ShowPreviewRowLines { get; set; }
+        public bool ShowGroupedColumns { get; set; }
+        public bool ShowErrorPanel { get; set; }
+        public NewItemRowPosition NewItemRowPosition { get; set; }
+
     }
 }

@@ -3,6 +3,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
+using DevExpress.XtraGrid.Views.Base;
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Base;
@@ -205,6 +206,94 @@ namespace DevExpress.XtraGrid.Views.Grid
             for (int i = 0; i < t.RowCount; i++)
                 if (t.Rows[i].Displayed) info.RowsInfo.Add(new ViewInfo.GridRowInfo(i, t.GetRowDisplayRectangle(i, false)));
             return info;
+        }
+
+
+        public GridOptionsFilter OptionsFilter { get; } = new GridOptionsFilter();
+        public GridOptionsDetail OptionsDetail { get; } = new GridOptionsDetail();
+        public string PaintStyleName { get; set; }
+        public string GroupPanelText { get; set; }
+        public DrawFocusRectStyle FocusRectStyle { get; set; }
+        public Base.ScrollVisibility HorzScrollVisibility { get; set; }
+        public Base.ShowButtonModeEnum ShowButtonMode { get; set; }
+
+        ViewFilter activeFilter;
+        public ViewFilter ActiveFilter { get { return activeFilter ?? (activeFilter = new ViewFilter(this)); } }
+
+        bool activeFilterEnabled = true;
+        string disabledFilter;
+
+        /// <summary>Turns ActiveFilterString off and on again.</summary>
+        public bool ActiveFilterEnabled
+        {
+            get { return activeFilterEnabled; }
+            set
+            {
+                if (activeFilterEnabled == value) return;
+                activeFilterEnabled = value;
+                if (!value) { disabledFilter = ActiveFilterString; ActiveFilterString = ""; }
+                else if (disabledFilter != null) { ActiveFilterString = disabledFilter; disabledFilter = null; }
+            }
+        }
+
+        public bool IsFilterRow(int rowHandle) { return false; }
+        public int GetChildRowHandle(int rowHandle, int childIndex) { return GridControl.InvalidRowHandle; }
+        public BaseView GetDetailView(int rowHandle, int relationIndex) { return null; }
+
+        /// <summary>The list the view shows.</summary>
+        public object DataSource { get { return Source.List; } }
+
+        /// <summary>The value in the cell being edited.</summary>
+        public object EditingValue
+        {
+            get { var t = Table; return t != null && t.IsCurrentCellInEditMode ? t.CurrentCell.EditedFormattedValue : null; }
+            set { var t = Table; if (t != null && t.CurrentCell != null) t.CurrentCell.Value = value; }
+        }
+
+        public void ShowPrintPreview() { if (GridControl != null) GridControl.ShowPrintPreview(); }
+
+        public void ShowLoadingPanel() { if (GridControl != null) GridControl.Cursor = Cursors.WaitCursor; }
+        public void HideLoadingPanel() { if (GridControl != null) GridControl.Cursor = Cursors.Default; }
+
+        /// <summary>Copies the selected rows' shown texts as tab-separated lines.</summary>
+        public void CopyToClipboard()
+        {
+            var lines = new List<string>();
+            var shown = new List<GridColumn>();
+            foreach (var c in Columns) if (c.Visible) shown.Add(c);
+            shown.Sort((a, b) => a.VisibleIndex.CompareTo(b.VisibleIndex));
+            if (OptionsBehavior.CopyToClipboardWithColumnHeaders) lines.Add(string.Join("\t", shown.ConvertAll(c => c.Caption)));
+            foreach (int r in GetSelectedRows()) lines.Add(string.Join("\t", shown.ConvertAll(c => GetRowCellDisplayText(r, c))));
+            if (lines.Count > 0) Clipboard.SetText(string.Join(Environment.NewLine, lines));
+        }
+
+        /// <summary>Saves the columns' field, caption, place, visibility and width.</summary>
+        public void SaveLayoutToXml(string path)
+        {
+            var doc = new System.Xml.Linq.XElement("GridLayout");
+            foreach (var c in Columns)
+                doc.Add(new System.Xml.Linq.XElement("Column", new System.Xml.Linq.XAttribute("Name", c.Name ?? ""), new System.Xml.Linq.XAttribute("FieldName", c.FieldName),
+                    new System.Xml.Linq.XAttribute("VisibleIndex", c.VisibleIndex), new System.Xml.Linq.XAttribute("Width", c.Width)));
+            doc.Save(path);
+        }
+
+        public void RestoreLayoutFromXml(string path)
+        {
+            using (var s = System.IO.File.OpenRead(path)) RestoreLayoutFromStream(s);
+        }
+
+        public void RestoreLayoutFromStream(System.IO.Stream stream)
+        {
+            var doc = System.Xml.Linq.XElement.Load(stream);
+            BeginUpdate();
+            foreach (var e in doc.Elements("Column"))
+            {
+                var c = Columns.ColumnByName((string)e.Attribute("Name")) ?? Columns.ColumnByFieldName((string)e.Attribute("FieldName"));
+                if (c == null) continue;
+                c.VisibleIndex = (int)e.Attribute("VisibleIndex");
+                c.Width = (int)e.Attribute("Width");
+            }
+            EndUpdate();
         }
 
     }

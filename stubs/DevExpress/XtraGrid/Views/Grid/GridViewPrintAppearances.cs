@@ -15,5 +15,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public AppearanceObject Lines { get; } = new AppearanceObject();
         public AppearanceObject GroupFooter { get; } = new AppearanceObject();
 
+        public AppearanceObject Preview { get; } = new AppearanceObject();
+
     }
 }

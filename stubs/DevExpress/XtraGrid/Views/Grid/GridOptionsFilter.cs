@@ -1,0 +1,12 @@
+// Stand-in for DevExpress DevExpress.XtraGrid.Views.Grid.GridOptionsFilter, written from this project's callers.
+namespace DevExpress.XtraGrid.Views.Grid
+{
+    public class GridOptionsFilter
+    {
+        public bool AllowFilterEditor { get; set; } = true;
+        public bool AllowColumnMRUFilterList { get; set; } = true;
+        public bool AllowMRUFilterList { get; set; } = true;
+        public bool ShowAllTableValuesInFilterPopup { get; set; }
+        public bool UseNewCustomFilterDialog { get; set; }
+    }
+}
