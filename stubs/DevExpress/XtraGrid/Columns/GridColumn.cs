@@ -120,5 +120,7 @@ namespace DevExpress.XtraGrid.Columns
         public void Group() { GroupIndex = 0; }
         public void UnGroup() { GroupIndex = -1; }
 
+        public OptionsColumnEditForm OptionsEditForm { get; } = new OptionsColumnEditForm();
+
     }
 }

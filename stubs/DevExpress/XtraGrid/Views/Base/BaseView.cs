@@ -19,6 +19,9 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public string Name { get; set; }
 
+        /// <summary>The list the view shows.</summary>
+        public virtual object DataSource { get { return null; } }
+
         /// <summary>The hosted DataGridView while this view is the grid's main view.</summary>
         internal DataGridView Table { get { return gridControl != null && gridControl.MainView == this ? gridControl.Table : null; } }
 

@@ -28,6 +28,8 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public GridColumnCollection Columns { get { return columns; } }
 
+        public override object DataSource { get { return source.List; } }
+
         /// <summary>The shown rows, in display order.</summary>
         internal BindingSource Source { get { return source; } }
 

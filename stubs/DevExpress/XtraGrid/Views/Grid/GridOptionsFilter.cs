@@ -8,5 +8,10 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool AllowMRUFilterList { get; set; } = true;
         public bool ShowAllTableValuesInFilterPopup { get; set; }
         public bool UseNewCustomFilterDialog { get; set; }
+        public int MRUFilterListPopupCount { get; set; } = 5;
+        public int MRUFilterListCount { get; set; } = 10;
+        public int MRUColumnFilterListCount { get; set; } = 5;
+        public bool AllowFilterIncrementalSearch { get; set; } = true;
+
     }
 }

@@ -217,8 +217,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         public Base.ScrollVisibility HorzScrollVisibility { get; set; }
         public Base.ShowButtonModeEnum ShowButtonMode { get; set; }
 
-        ViewFilter activeFilter;
-        public ViewFilter ActiveFilter { get { return activeFilter ?? (activeFilter = new ViewFilter(this)); } }
+        Base.ViewFilter activeFilter;
+        public Base.ViewFilter ActiveFilter { get { return activeFilter ?? (activeFilter = new Base.ViewFilter(this)); } }
 
         bool activeFilterEnabled = true;
         string disabledFilter;
@@ -240,8 +240,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public int GetChildRowHandle(int rowHandle, int childIndex) { return GridControl.InvalidRowHandle; }
         public BaseView GetDetailView(int rowHandle, int relationIndex) { return null; }
 
-        /// <summary>The list the view shows.</summary>
-        public object DataSource { get { return Source.List; } }
 
         /// <summary>The value in the cell being edited.</summary>
         public object EditingValue
