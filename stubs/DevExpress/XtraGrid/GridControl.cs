@@ -58,7 +58,7 @@ namespace DevExpress.XtraGrid
             table.KeyDown += (s, e) => { ProcessGridKey?.Invoke(this, e); if (e.Handled) return; OnKeyDown(e); if (mainView != null) mainView.RaiseKeyDown(e); };
             table.KeyUp += (s, e) => { OnKeyUp(e); if (mainView != null) mainView.RaiseKeyUp(e); };
             table.KeyPress += (s, e) => { OnKeyPress(e); if (mainView != null) mainView.RaiseKeyPress(e); };
-            table.MouseDown += (s, e) => { OnMouseDown(e); if (mainView != null) mainView.RaiseMouseDown(e); };
+            table.MouseDown += (s, e) => { var dx = DevExpress.Utils.DXMouseEventArgs.GetMouseArgs(e); OnMouseDown(dx); if (mainView != null) mainView.RaiseMouseDown(dx); };
             table.MouseUp += (s, e) => { OnMouseUp(e); if (mainView != null) mainView.RaiseMouseUp(e); };
             Controls.Add(table);
             Controls.Add(findBox);

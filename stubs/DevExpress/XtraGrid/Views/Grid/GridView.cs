@@ -294,5 +294,17 @@ namespace DevExpress.XtraGrid.Views.Grid
             EndUpdate();
         }
 
+
+        /// <summary>The row, cell or header at a point of the grid control.</summary>
+        public ViewInfo.GridHitInfo CalcHitInfo(Point point)
+        {
+            var t = Table;
+            if (t == null) return new ViewInfo.GridHitInfo(GridControl.InvalidRowHandle, null, false, false);
+            var hit = t.HitTest(point.X, point.Y);
+            GridColumn column = hit.ColumnIndex >= 0 ? t.Columns[hit.ColumnIndex].Tag as GridColumn : null;
+            bool inRow = hit.Type == DataGridViewHitTestType.Cell || hit.Type == DataGridViewHitTestType.RowHeader;
+            return new ViewInfo.GridHitInfo(inRow ? hit.RowIndex : GridControl.InvalidRowHandle, column, inRow, hit.Type == DataGridViewHitTestType.ColumnHeader);
+        }
+
     }
 }
