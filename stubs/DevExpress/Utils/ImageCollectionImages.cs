@@ -1,4 +1,4 @@
-// Stand-in for DevExpress the image list of DevExpress.Utils.ImageCollection (ImageCollection.Images), written from this project's callers.
+// Stand-in for DevExpress DevExpress.Utils.ImageCollectionImages (ImageCollection.Images), written from this project's callers.
 using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;

@@ -1,4 +1,4 @@
-// Stand-in for DevExpress the Title/Contents/Footer parts of DevExpress.Utils.SuperToolTipSetupArgs, written from this project's callers.
+// Stand-in for DevExpress DevExpress.Utils.ToolTipItemText (the Title, Contents and Footer of SuperToolTipSetupArgs), written from this project's callers.
 namespace DevExpress.Utils
 {
     public class ToolTipItemText

@@ -1,4 +1,4 @@
-// Stand-in for DevExpress the item list of DevExpress.XtraLayout.LayoutControlGroup (LayoutControlGroup.Items), written from this project's callers.
+// Stand-in for DevExpress DevExpress.XtraLayout.LayoutGroupItemCollection (LayoutControlGroup.Items), written from this project's callers.
 using System.Collections.ObjectModel;
 
 namespace DevExpress.XtraLayout

@@ -1,4 +1,4 @@
-// Stand-in for DevExpress the TabPages of DevExpress.XtraLayout.TabbedControlGroup, written from this project's callers.
+// Stand-in for DevExpress DevExpress.XtraLayout.TabbedGroupPages (TabbedControlGroup.TabPages), written from this project's callers.
 using System.Collections.ObjectModel;
 
 namespace DevExpress.XtraLayout

@@ -1,4 +1,4 @@
-// Stand-in for DevExpress the ImageOptions of DevExpress.XtraNavBar items and groups, written from this project's callers.
+// Stand-in for DevExpress DevExpress.XtraNavBar.NavBarImageOptions (ImageOptions of navigation bar items and groups), written from this project's callers.
 namespace DevExpress.XtraNavBar
 {
     public class NavBarImageOptions
