@@ -40,5 +40,36 @@ namespace DevExpress.XtraEditors
         }
 
         public IStyleController StyleController { get; set; }
+
+        SimpleButtonImageOptions imageOptions;
+
+        public SimpleButtonImageOptions ImageOptions
+        {
+            get
+            {
+                if (imageOptions == null)
+                {
+                    imageOptions = new SimpleButtonImageOptions();
+                    imageOptions.Changed = () =>
+                    {
+                        Image img = imageOptions.Image ?? ImageCollection.GetImage(imageOptions.ImageList ?? imageList, imageOptions.ImageIndex);
+                        if (img != null) base.Image = img;
+                    };
+                }
+                return imageOptions;
+            }
+        }
+
+        public SuperToolTip SuperTip { get; set; }
+
+
+        public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
+        public ImageLocation ImageLocation { get; set; }
+
+        static readonly ToolTip toolTips = new ToolTip();
+        string toolTip;
+
+        public string ToolTip { get { return toolTip; } set { toolTip = value; toolTips.SetToolTip(this, value); } }
+
     }
 }
