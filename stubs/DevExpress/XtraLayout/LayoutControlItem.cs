@@ -78,5 +78,10 @@ namespace DevExpress.XtraLayout
         }
 
 
+
+        public bool TrimClientAreaToControl { get; set; } = true;
+        public bool FillControlToClientArea { get; set; } = true;
+        public LayoutItemImageOptions ImageOptions { get; } = new LayoutItemImageOptions();
+
     }
 }

@@ -28,6 +28,8 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public GridColumnCollection Columns { get { return columns; } }
 
+        public override object DataSource { get { return source.List; } }
+
         /// <summary>The shown rows, in display order.</summary>
         internal BindingSource Source { get { return source; } }
 
@@ -248,6 +250,8 @@ namespace DevExpress.XtraGrid.Views.Base
                 object row = look.GetDataSourceRowByKeyValue(value);
                 text = row == null ? "" : look.DisplayOf(row);
             }
+            else if (column.ColumnEdit != null && string.IsNullOrEmpty(column.DisplayFormat.FormatString) && !string.IsNullOrEmpty(column.ColumnEdit.DisplayFormat.FormatString))
+                text = column.ColumnEdit.DisplayFormat.GetDisplayText(value);
             else text = column.DisplayFormat.GetDisplayText(value);
             var e = new CustomColumnDisplayTextEventArgs(GetDataSourceRowIndex(rowHandle), column, value, text);
             CustomColumnDisplayText?.Invoke(this, e);
