@@ -5,8 +5,12 @@ using DevExpress.Utils;
 namespace DevExpress.XtraEditors
 {
     /// <summary>A WinForms GroupBox: a frame with a caption around its controls.</summary>
-    public class GroupControl : GroupBox
+    public class GroupControl : GroupBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { SuspendLayout(); }
+
+        public void EndInit() { ResumeLayout(true); }
+
         readonly AppearanceObject appearance = new AppearanceObject();
         readonly AppearanceObject appearanceCaption = new AppearanceObject();
 

@@ -5,8 +5,12 @@ using DevExpress.Utils;
 namespace DevExpress.XtraEditors
 {
     /// <summary>A WinForms Panel with a DevExpress border style and appearance.</summary>
-    public class PanelControl : Panel
+    public class PanelControl : Panel, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { SuspendLayout(); }
+
+        public void EndInit() { ResumeLayout(true); }
+
         readonly AppearanceObject appearance = new AppearanceObject();
         Controls.BorderStyles borderStyle;
 
