@@ -23,7 +23,7 @@ Namespace My
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8081/LicenseService/Service.asmx")>
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8031/Service.asmx")>
         Public ReadOnly Property CHK_NETWinForms_LicenseService_Service() As String
             Get
                 Return CType(Me("CHK_NETWinForms_LicenseService_Service"), String)
@@ -32,7 +32,7 @@ Namespace My
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8081/LicenseService2012/Service.asmx")>
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8031/Service.asmx")>
         Public ReadOnly Property CHK_NETWinForms_v5_1_0_9_LicenseService2012_Service() As String
             Get
                 Return CType(Me("CHK_NETWinForms_v5_1_0_9_LicenseService2012_Service"), String)
@@ -41,7 +41,7 @@ Namespace My
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8081/ProductsService/Service.asmx")>
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8034/ProductsService/Service.asmx")>
         Public ReadOnly Property CHK_NETWinForms_ProductsService_Service() As String
             Get
                 Return CType(Me("CHK_NETWinForms_ProductsService_Service"), String)
