@@ -78,7 +78,6 @@ namespace DevExpress.XtraBars
             Build();
         }
         public bool TransparentEditorsMode { get; set; }
-        public DevExpress.XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new DevExpress.XtraEditors.Repository.RepositoryItemCollection();
         public bool UseAltKeyForMenu { get; set; } = true;
         public bool UseF10KeyForMenu { get; set; } = true;
 

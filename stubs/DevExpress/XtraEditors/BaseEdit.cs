@@ -83,24 +83,6 @@ namespace DevExpress.XtraEditors
             properties.RaiseClick(this);
         }
 
-        protected override void OnDoubleClick(EventArgs e)
-        {
-            base.OnDoubleClick(e);
-            properties.RaiseDoubleClick(this);
-        }
-
-        protected override void OnKeyDown(System.Windows.Forms.KeyEventArgs e)
-        {
-            base.OnKeyDown(e);
-            properties.RaiseKeyDown(this, e);
-        }
-
-        protected override void OnKeyPress(System.Windows.Forms.KeyPressEventArgs e)
-        {
-            base.OnKeyPress(e);
-            properties.RaiseKeyPress(this, e);
-        }
-
         protected virtual void OnEditValueChanged()
         {
             base.OnTextChanged(EventArgs.Empty);
