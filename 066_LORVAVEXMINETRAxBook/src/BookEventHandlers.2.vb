@@ -97,11 +97,11 @@ Partial Public Class BookEventHandlers
             Dim Tipo As String = eBookForm.BookTreeView.GetValue("Tipo").ToString().Trim()
             ' These payment, expense and planning nodes always lock the receipts grid, whatever
             ' the passes below do.
-            If Not eBookForm Is Nothing AndAlso (NodePath = eBOOK.[GLOBAL].CONFIG.const_Node_Abono_Clientes Or _
-                NodePath = eBOOK.[GLOBAL].CONFIG.const_Node_Pagos_Realizados Or _
-                NodePath = eBOOK.[GLOBAL].CONFIG.const_Node_othProveedorPagoRealizado Or _
-                NodePath = eBOOK.[GLOBAL].CONFIG.const_Node_Gastos_efectuados Or _
-                NodePath = eBOOK.[GLOBAL].CONFIG.const_Node_PlaneacionFinanciera) Then
+            If Not eBookForm Is Nothing AndAlso (NodePath = PROCNASA.[GLOBAL].CONFIG.const_Node_Abono_Clientes Or _
+                NodePath = PROCNASA.[GLOBAL].CONFIG.const_Node_Pagos_Realizados Or _
+                NodePath = PROCNASA.[GLOBAL].CONFIG.const_Node_othProveedorPagoRealizado Or _
+                NodePath = PROCNASA.[GLOBAL].CONFIG.const_Node_Gastos_efectuados Or _
+                NodePath = PROCNASA.[GLOBAL].CONFIG.const_Node_PlaneacionFinanciera) Then
                 With eBookForm
                     .BookTreeView.handle_buttons()
                     .gridRecibos.Enabled = False
@@ -113,7 +113,7 @@ Partial Public Class BookEventHandlers
             'Datos del Documento
             idEmpresa = eBookForm.BookTreeView.GetValue("txtEmpresaID").ToString().Trim()
             'Datos del Libro
-            objDocument = New eBook.BusinessLayer.CLS_Book_Document(New eBOOK.BusinessLayer.CLS_Book().GetBook(eBOOK.[GLOBAL].CONFIG.const_idLibroCompras))
+            objDocument = New eBook.BusinessLayer.CLS_Book_Document(New eBOOK.BusinessLayer.CLS_Book().GetBook(PROCNASA.[GLOBAL].CONFIG.const_idLibroCompras))
             objDocument.SetNumDocto(1) 'Factura
             'Evaluamos
             If Not objDocument.dtEnc Is Nothing AndAlso objDocument.dtEnc.Rows.Count > 0 AndAlso objDocument.dtEnc.Rows(0)("idEmpresa") = idEmpresa Then
@@ -158,7 +158,7 @@ Partial Public Class BookEventHandlers
                         ' A stored "0" date is shown as an empty cell.
                         If Row("fecVencimient").ToString() = "0" Then Row("fecVencimient") = DBNull.Value
                         If Row("fecPago").ToString() = "0" Then Row("fecPago") = DBNull.Value
-                        If NodePath = eBOOK.[GLOBAL].CONFIG.const_Node_Gastos_efectuados Then
+                        If NodePath = PROCNASA.[GLOBAL].CONFIG.const_Node_Gastos_efectuados Then
                             idCuenta = Row("idDocumento").ToString
                             ' consultaIva runs once per row, and its first row's pagaIva text
                             ' becomes the column list of the SELECT. It must return at least one
@@ -239,7 +239,7 @@ Partial Public Class BookEventHandlers
                 DGV_2 = CType(eBookForm.gridLibro, Windows.Forms.DataGridView)
                 ' In a single-line If, both statements after Then are conditional, so the header
                 ' height changes only for the planning node.
-                If NodePath = eBOOK.[GLOBAL].CONFIG.const_Node_PlaneacionFinanciera Then DGV_2.Columns("estado").Visible = True : DGV_2.ColumnHeadersHeight = 33
+                If NodePath = PROCNASA.[GLOBAL].CONFIG.const_Node_PlaneacionFinanciera Then DGV_2.Columns("estado").Visible = True : DGV_2.ColumnHeadersHeight = 33
                 RowsReview_ = CType(DGV_2.DataSource, DataTable).Select(String.Empty, String.Empty, DataViewRowState.CurrentRows)
                 If Not RowsReview_ Is Nothing AndAlso RowsReview_.Length > 0 Then
                     For Each row_ In RowsReview_

@@ -157,7 +157,7 @@ Partial Public Class BookEventHandlers
                                 Next
                                 If (blnProductoEnPedido) Then
                                     domEnc.dtEnc.Rows(0)(ConstantsConceptos.ConstantsEncabezado.Estado) = ConstantsConceptos.ConstantsStatusDocumento.Temporal
-                                    domEnc.dtEnc.Rows(0)(ConstantsConceptos.ConstantsEncabezado.CodigoUsuario) = CONFIG.User
+                                    domEnc.dtEnc.Rows(0)(ConstantsConceptos.ConstantsEncabezado.CodigoUsuario) = CONFIG.Username
                                     ' The order is saved here, inside validation, before True
                                     ' reaches the caller.
                                     domEnc.Save()
@@ -232,7 +232,7 @@ Partial Public Class BookEventHandlers
                                 Next
                                 If (blnProductoEnPedido) Then
                                     domEnc.dtEnc.Rows(0)(ConstantsConceptos.ConstantsEncabezado.Estado) = ConstantsConceptos.ConstantsStatusDocumento.Temporal
-                                    domEnc.dtEnc.Rows(0)(ConstantsConceptos.ConstantsEncabezado.CodigoUsuario) = CONFIG.User
+                                    domEnc.dtEnc.Rows(0)(ConstantsConceptos.ConstantsEncabezado.CodigoUsuario) = CONFIG.Username
                                     domEnc.Save()
                                 Else
                                     domEnc.dtEnc.Rows(0)(ConstantsConceptos.ConstantsEncabezado.Estado) = ConstantsConceptos.ConstantsStatusDocumento.Cerrado
@@ -262,7 +262,7 @@ Partial Public Class BookEventHandlers
                 For Each RowDet As DataRow In SelectedRowsBase
                     ' This is called with the same arguments for every row, and any False stops
                     ' validation.
-                    If Not Inventarios_ValidaUnidadSalida(eBookForm, dgwDocumentDetail) Then
+                    If Not xBook.Inventarios_ValidaUnidadSalida(eBookForm, dgwDocumentDetail) Then
                         Return False
                     End If
 

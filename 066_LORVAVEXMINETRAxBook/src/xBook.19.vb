@@ -36,7 +36,7 @@ Partial Public Class xBook
             End Try
 
             Dim xBook As New CLS_Book
-            Dim xInfo As CLS_BookInfo = xBook.GetInfo(owner.BookType)
+            Dim xInfo As CLS_BookInfo = xBook.GetBook(owner.BookType)
 
             Dim xStr As String
             If IsNumeric(xKode.Substring(0, 1)) Then
@@ -126,7 +126,7 @@ Partial Public Class xBook
             If (xStr = String.Empty) Or (xStr.Trim = "-") Then Return True
 
             Dim xBook As New CLS_Book
-            xInfo = xBook.GetInfo(owner.BookType)                                  '--Ambil data informasi TabelHeader, TabelDetail, Judul Halaman, Jenis BookNya untuk url SQL Script
+            xInfo = xBook.GetBook(owner.BookType)                                  '--Ambil data informasi TabelHeader, TabelDetail, Judul Halaman, Jenis BookNya untuk url SQL Script
             ' NOTASATUAN is matched against the part after the letter, and rows whose KODE equals
             ' the letter are ignored.
             Dim xStrDetail As String = String.Format("SELECT * FROM {0} AS K INNER JOIN {1} AS D ON D.KODENOTA = K.KODENOTA " & _

@@ -66,7 +66,7 @@ Partial Public Class xBook
             strSegunda = CallByName(CallByName(objContext, StringLookup.GetString(1078660334), CallType.Get), StringLookup.GetString(1078657502), CallType.Get, "BookRevisorRegister2").ToString().Trim()
             intNumdoc = 0
 
-            Dim neBook As New CLS_Book_Document(New CLS_Book().GetBook("Book"))
+            Dim neBook As New CLS_Book_Document(New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("Book"))
             neBook.SetNumDocto(1)
 
             If Not neBook.dtEnc Is Nothing AndAlso neBook.dtEnc.Rows.Count > 0 Then
@@ -74,7 +74,7 @@ Partial Public Class xBook
 
                     If CallByName(CallByName(CallByName(objContext, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get) <> String.Empty Then intNumdoc = Convert.ToInt32(CallByName(CallByName(CallByName(objContext, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get))
                     If intNumdoc > 0 And Not strSegunda = "AUTOR" Then
-                        Dim eBook2 As New CLS_Book_Document(New CLS_Book().GetBook("Book"))
+                        Dim eBook2 As New CLS_Book_Document(New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("Book"))
                         eBook2.SetNumDocto(intNumdoc)
                         If Not eBook2.dtEnc Is Nothing AndAlso eBook2.dtEnc.Rows.Count > 0 Then
 
@@ -118,7 +118,7 @@ Partial Public Class xBook
 
         Try
             Dim strAutorizador As String = CallByName(CallByName(objContext, StringLookup.GetString(1078660334), CallType.Get), StringLookup.GetString(1078657502), CallType.Get, "BookNumber").ToString().Trim()
-            Dim eBook As New CLS_Book_Document(New CLS_Book().GetBook("Book"))
+            Dim eBook As New CLS_Book_Document(New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("Book"))
             eBook.SetNumDocto(1)
 
 
@@ -210,7 +210,7 @@ Partial Public Class xBook
                         Return False
                     End Try
 
-                    eBook = New CLS_Book_Document(New CLS_Book().GetBook("Book"))
+                    eBook = New CLS_Book_Document(New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("Book"))
                     eBook.SetNumDocto(1)
 
                     If eBook.dtEnc.Rows(0)(StringLookup.GetString(1078704974)) = StringLookup.GetString(1078663543) AndAlso eBook.dtEnc.Rows(0)(StringLookup.GetString(1078658422)) = dblRevision.ToString() Then

@@ -217,6 +217,46 @@ Namespace WSConsultaCiudadano
         End Sub
     End Class
     
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=true, WrapperName:="BusquedaPorNuiIndividualResponse", WrapperNamespace:="http://www.registrocivil.gob.ec"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Class BusquedaPorNuiIndividualResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="http://www.registrocivil.gob.ec", Order:=0),  _
+         System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public [return] As ciudadano
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal [return] As ciudadano)
+            MyBase.New
+            Me.[return] = [return]
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=true, WrapperName:="BusquedaPorNombreResponse", WrapperNamespace:="http://www.registrocivil.gob.ec"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Public Class BusquedaPorNombreResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Namespace:="http://www.registrocivil.gob.ec", Order:=0),  _
+         System.Xml.Serialization.XmlElementAttribute(Form:=System.Xml.Schema.XmlSchemaForm.Unqualified)>  _
+        Public [return] As ciudadanos
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal [return] As ciudadanos)
+            MyBase.New
+            Me.[return] = [return]
+        End Sub
+    End Class
+    
     ''' <summary>
     ''' One client holds one channel, so each instance should be closed after use or aborted after a
     ''' fault.

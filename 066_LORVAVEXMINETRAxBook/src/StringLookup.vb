@@ -1,0 +1,19 @@
+''' <summary>
+''' The library's hidden strings. Their text is not part of this build: each call returns the
+''' number it is given, as text.
+''' </summary>
+Public NotInheritable Class StringLookup
+
+    Public Shared Function dc(ByVal n As Integer) As String
+        Return n.ToString()
+    End Function
+
+    Public Shared Function GetString(ByVal n As Integer) As String
+        Return n.ToString()
+    End Function
+
+    Public Shared Function LookupString(ByVal n As Integer) As String
+        Return n.ToString()
+    End Function
+
+End Class
