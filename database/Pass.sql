@@ -81,6 +81,16 @@ CREATE TABLE tb_position_rights (
 )
 GO
 
+-- The systems whose rights the programs check (CoreFoundation's ABCP CLS_System: code, description,
+-- working folder).
+CREATE TABLE SISTEMA (
+    ID INT IDENTITY(1,1) PRIMARY KEY,
+    CVESIS99 NVARCHAR(100) NOT NULL,
+    DESSIS99 NVARCHAR(200) NULL,
+    DIRTRA99 NVARCHAR(500) NULL
+)
+GO
+
 -- The first user: login admin, password admin. PASET holds Funciones.Codifica_("admin"), the
 -- encoding CLS_USUARIO compares with (computed by running that function).
 INSERT INTO dbTABPASS (INICPW, NOMBREPW, LOGIN, PASET, NIVEL, DIAINI, DIAFIN, DIAS, EMAIL)
