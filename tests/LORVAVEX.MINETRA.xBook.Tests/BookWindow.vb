@@ -13,6 +13,8 @@ Public Class BookForm
     Public ReadOnly ItemsBook As New Control
     Public ReadOnly gbSerie As New GroupBox
     Public DetailGrid As New DataGridView
+    Public ReadOnly TablaActiva As New Record
+    Public ReadOnly Record As New Record
 
     Public Function GetBookSheetControls() As Record
         Return Sheet
@@ -40,6 +42,7 @@ Public Class Record
     Public Parent As Object
     Public Owner As Object
     Public Grid As DataGridView
+    Public Column As String
     Public ActiveCell As New Cell
 
     Public Function Item(ByVal Name As String) As Object
@@ -61,6 +64,14 @@ Public Class Record
     Public Function GetControlByCaption(ByVal Caption As String) As Object
         Return Item(Caption)
     End Function
+
+    Public Function GetObject(ByVal Name As String) As Object
+        Return Item(Name)
+    End Function
+
+    Public Sub PutObject(ByVal Name As String, ByVal Value As Object)
+        Values(Name) = Value
+    End Sub
 
     Public Function GetFieldValue(ByVal Name As String) As Object
         Return Item(Name)
@@ -90,6 +101,10 @@ Public Class Record
         Values(Name) = Value
     End Sub
 
+    Public Sub AssignValue(ByVal Name As String, ByVal Value As Object)
+        Values(Name) = Value
+    End Sub
+
     Public Sub Locked()
         IsLocked = True
     End Sub
@@ -99,6 +114,18 @@ Public Class Record
 
     ''' <summary>The record itself as the current row of its binding source or view.</summary>
     Public ReadOnly Property Current As Record
+        Get
+            Return Me
+        End Get
+    End Property
+
+    Public ReadOnly Property Columns As Record
+        Get
+            Return Me
+        End Get
+    End Property
+
+    Public ReadOnly Property Properties As Record
         Get
             Return Me
         End Get
@@ -121,4 +148,10 @@ End Class
 Public Class Cell
     Public Value As Object
     Public Formula As String = String.Empty
+End Class
+
+''' <summary>A customer attribute of the engine: its columns (Properties.Column) and its value.</summary>
+Public Class CustomerAttribute
+    Inherits Record
+    Public Value As Object
 End Class
