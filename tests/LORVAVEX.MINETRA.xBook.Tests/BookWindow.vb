@@ -15,6 +15,9 @@ Public Class BookForm
     Public DetailGrid As New DataGridView
     Public ReadOnly TablaActiva As New Record
     Public ReadOnly Record As New Record
+    Public ReadOnly Recibos As New Record
+    Public ReadOnly BookTreeView As New Record
+    Public ReadOnly gridRecibos As New DataGridView
 
     Public Function GetBookSheetControls() As Record
         Return Sheet
@@ -44,6 +47,8 @@ Public Class Record
     Public Grid As DataGridView
     Public Column As String
     Public ActiveCell As New Cell
+    Public ReadOnly txtIdRecibo As New TextBox
+    Public ButtonsHandled As Boolean
 
     Public Function Item(ByVal Name As String) As Object
         Return If(Values.ContainsKey(Name), Values(Name), String.Empty)
@@ -107,6 +112,10 @@ Public Class Record
 
     Public Sub Locked()
         IsLocked = True
+    End Sub
+
+    Public Sub handle_buttons()
+        ButtonsHandled = True
     End Sub
 
     Public Sub SuspendLayout()

@@ -57,4 +57,21 @@ Public Class EngineTests
         End Using
     End Sub
 
+    ''' <summary>The receipts grid stays open only to a user with the second right of the xBook system.</summary>
+    <Fact>
+    Public Sub ReceiptsNeedTheXBookRight()
+        Dim XBook As Integer = New LORVAVEX.MINETRA.CoreFoundation.ABCP.BusinessLayer.CLS_System().Save(
+            New LORVAVEX.MINETRA.CoreFoundation.ABCP.EntityObjects.CLS_SystemInfo With {.Code = LORVAVEX.MINETRA.CoreFoundation.ABCP.SystemInfo.se_xBook, .Description = "xBook"})
+
+        Using Window As New BookForm()
+            BookEventHandlers.ExecuteHandler(Window, "monyordisablecontrolsrecibos", "", "")
+            Assert.False(Window.gridRecibos.Enabled)
+            Assert.True(Window.BookTreeView.ButtonsHandled)
+
+            DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO tb_user_rights (id_user, SISTEMAID, id_right, VALOR) VALUES (1, {0}, 1, 1)", XBook), [GLOBAL].CONFIG.PassConnectionString)
+            BookEventHandlers.ExecuteHandler(Window, "monyordisablecontrolsrecibos", "", "")
+            Assert.True(Window.gridRecibos.Enabled)
+        End Using
+    End Sub
+
 End Class
