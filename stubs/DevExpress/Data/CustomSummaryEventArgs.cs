@@ -12,5 +12,7 @@ namespace DevExpress.Data
         public bool TotalValueReady { get; set; }
         public CustomSummaryProcess SummaryProcess { get; set; }
         public object Row { get; set; }
+        public bool IsTotalSummary { get; set; } = true;
+        public bool IsGroupSummary { get { return !IsTotalSummary; } }
     }
 }

@@ -69,5 +69,12 @@ namespace DevExpress.Utils
 
         public FontStyle FontStyleDelta { get; set; }
 
+
+        /// <summary>Fills the bounds with BackColor.</summary>
+        public void DrawBackground(GraphicsCache cache, Rectangle bounds)
+        {
+            using (var b = new SolidBrush(backColor.IsEmpty ? SystemColors.Window : backColor)) cache.Graphics.FillRectangle(b, bounds);
+        }
+
     }
 }

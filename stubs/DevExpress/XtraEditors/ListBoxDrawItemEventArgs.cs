@@ -13,5 +13,6 @@ namespace DevExpress.XtraEditors
         public object Item { get; private set; }
         public DevExpress.Utils.AppearanceObject Appearance { get; private set; }
         public bool Handled { get; set; }
+        public DevExpress.Utils.GraphicsCache Cache { get { return new DevExpress.Utils.GraphicsCache(Graphics); } }
     }
 }

@@ -139,7 +139,7 @@ namespace DevExpress.XtraGrid
                         string field = string.IsNullOrEmpty(item.FieldName) ? c.FieldName : item.FieldName;
                         var values = new System.Collections.Generic.List<object>();
                         for (int r = 0; r < view.RowCount; r++) values.Add(view.GetRowCellValue(r, field));
-                        item.SummaryValue = item.Compute(values);
+                        item.SummaryValue = item.SummaryType == DevExpress.Data.SummaryItemType.Custom ? view.CustomSummary(item) : item.Compute(values);
                         totals.Add(c.Caption + ": " + item.GetDisplayText(item.SummaryValue));
                     }
             footer.Text = string.Join("    ", totals);

@@ -27,5 +27,11 @@ namespace DevExpress.XtraPivotGrid
             return field == null || cell.Records == null || cell.Records.Count == 0 ? null : XtraEditors.ListSource.Field(cell.Records[0], field.FieldName);
         }
 
+
+        public PivotGridCustomTotal RowCustomTotal { get { return null; } }
+        public PivotGridCustomTotal ColumnCustomTotal { get { return null; } }
+
+        public PivotSummaryDataSource CreateSummaryDataSource() { return new PivotSummaryDataSource(cell.Records); }
+
     }
 }

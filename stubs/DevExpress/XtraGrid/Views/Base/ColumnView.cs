@@ -547,6 +547,25 @@ namespace DevExpress.XtraGrid.Views.Base
         public event DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventHandler ValidatingEditor;
         public event DevExpress.Data.CustomSummaryEventHandler CustomSummaryCalculate;
 
+        /// <summary>Lets CustomSummaryCalculate handlers compute a Custom total over the shown rows.</summary>
+        internal object CustomSummary(GridSummaryItem item)
+        {
+            if (CustomSummaryCalculate == null) return null;
+            var e = new DevExpress.Data.CustomSummaryEventArgs { Item = item, SummaryProcess = DevExpress.Data.CustomSummaryProcess.Start };
+            CustomSummaryCalculate(this, e);
+            e.SummaryProcess = DevExpress.Data.CustomSummaryProcess.Calculate;
+            for (int r = 0; r < RowCount; r++)
+            {
+                e.RowHandle = r;
+                e.Row = GetRow(r);
+                e.FieldValue = GetRowCellValue(r, item.FieldName);
+                CustomSummaryCalculate(this, e);
+            }
+            e.SummaryProcess = DevExpress.Data.CustomSummaryProcess.Finalize;
+            CustomSummaryCalculate(this, e);
+            return e.TotalValue;
+        }
+
         internal void RaiseValidatingEditor(DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventArgs e) { ValidatingEditor?.Invoke(this, e); }
         public event CellValueChangedEventHandler CellValueChanged;
         public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;

@@ -7,5 +7,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     {
         public CustomMasterRowEventArgs(int rowHandle) { RowHandle = rowHandle; }
         public int RowHandle { get; private set; }
+        public int RelationIndex { get; set; }
     }
 }
