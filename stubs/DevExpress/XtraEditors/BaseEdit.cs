@@ -59,12 +59,6 @@ namespace DevExpress.XtraEditors
             OnEditValueChanged();
         }
 
-        protected override void OnClick(EventArgs e)
-        {
-            base.OnClick(e);
-            properties.RaiseClick(this);
-        }
-
         protected override void OnDoubleClick(EventArgs e)
         {
             base.OnDoubleClick(e);
@@ -81,6 +75,12 @@ namespace DevExpress.XtraEditors
         {
             base.OnKeyPress(e);
             properties.RaiseKeyPress(this, e);
+        }
+
+        protected override void OnClick(EventArgs e)
+        {
+            base.OnClick(e);
+            properties.RaiseClick(this);
         }
 
         protected virtual void OnEditValueChanged()

@@ -25,6 +25,8 @@ namespace DevExpress.XtraLayout
 
         public ContentAlignment ControlAlignment { get; set; }
 
+        public DevExpress.Utils.VertAlignment ContentVertAlignment { get; set; }
+
         internal override void Arrange(LayoutControl owner, Rectangle bounds, bool visible)
         {
             bool showText = visible && TextVisible && !string.IsNullOrEmpty(Text);
@@ -75,7 +77,6 @@ namespace DevExpress.XtraLayout
             set { if (control != null) control.Enabled = value; }
         }
 
-        public DevExpress.Utils.VertAlignment ContentVertAlignment { get; set; }
 
 
         public bool TrimClientAreaToControl { get; set; } = true;
