@@ -9,10 +9,8 @@ namespace DevExpress.Data
         public int RowHandle { get; set; }
         public object FieldValue { get; set; }
         public object TotalValue { get; set; }
-        public bool TotalValueReady { get; set; }
         public CustomSummaryProcess SummaryProcess { get; set; }
         public object Row { get; set; }
         public bool IsTotalSummary { get; set; } = true;
-        public bool IsGroupSummary { get { return !IsTotalSummary; } }
     }
 }

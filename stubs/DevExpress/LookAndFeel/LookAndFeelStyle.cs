@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.LookAndFeel.LookAndFeelStyle, written from this project's callers.
 namespace DevExpress.LookAndFeel
 {
-    public enum LookAndFeelStyle { Flat, UltraFlat, Style3D, Office2003, Skin }
+    public enum LookAndFeelStyle { Flat, UltraFlat, Skin }
 }

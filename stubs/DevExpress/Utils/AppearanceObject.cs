@@ -31,12 +31,11 @@ namespace DevExpress.Utils
         FontStyle fontStyleDelta;
         /// <summary>Styles added to the font the owner already has.</summary>
         public FontStyle FontStyleDelta { get { return fontStyleDelta; } set { fontStyleDelta = value; OnChanged(); } }
-        public System.Drawing.Drawing2D.LinearGradientMode GradientMode { get; set; }
         public TextOptions TextOptions { get { return textOptions; } }
         public AppearanceOptions Options { get { return options; } }
 
         /// <summary>Copies the set values onto a WinForms control.</summary>
-        public void ApplyTo(System.Windows.Forms.Control control)
+        internal void ApplyTo(System.Windows.Forms.Control control)
         {
             if (control == null) return;
             if (font != null) control.Font = font;
@@ -49,7 +48,7 @@ namespace DevExpress.Utils
         }
 
         /// <summary>Copies the set values onto a grid cell style.</summary>
-        public void ApplyTo(System.Windows.Forms.DataGridViewCellStyle style)
+        internal void ApplyTo(System.Windows.Forms.DataGridViewCellStyle style)
         {
             if (style == null) return;
             if (font != null) style.Font = font;

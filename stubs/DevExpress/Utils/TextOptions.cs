@@ -15,7 +15,7 @@ namespace DevExpress.Utils
         public Trimming Trimming { get; set; }
 
         /// <summary>The WinForms alignment that these options stand for.</summary>
-        public System.Drawing.ContentAlignment ToContentAlignment()
+        internal System.Drawing.ContentAlignment ToContentAlignment()
         {
             int col = hAlignment == HorzAlignment.Center ? 1 : hAlignment == HorzAlignment.Far ? 2 : 0;
             int row = vAlignment == VertAlignment.Center || vAlignment == VertAlignment.Default ? 1 : vAlignment == VertAlignment.Bottom ? 2 : 0;

@@ -8,8 +8,5 @@ namespace DevExpress.Utils
     {
         public ToolTipController() { }
         public ToolTipController(IContainer container) { if (container != null) container.Add(this); }
-
-        public bool AllowHtmlText { get; set; }
-        public ToolTipIconType IconType { get; set; }
     }
 }

@@ -12,7 +12,6 @@ namespace DevExpress.XtraBars
 
         public BarButtonStyle ButtonStyle { get; set; }
         public bool Down { get { return down; } set { down = value; OnChanged(); } }
-        public bool AllowAllUp { get; set; }
         public int GroupIndex { get; set; }
         public bool ActAsDropDown { get; set; }
         public PopupMenu DropDownControl { get; set; }

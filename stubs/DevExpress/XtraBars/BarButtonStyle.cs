@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraBars.BarButtonStyle, written from this project's callers.
 namespace DevExpress.XtraBars
 {
-    public enum BarButtonStyle { Default, Check, DropDown, CheckDropDown }
+    public enum BarButtonStyle { Default, Check, DropDown }
 }

@@ -28,7 +28,6 @@ namespace DevExpress.XtraBars
 
         /// <summary>Width of the editor in the bar.</summary>
         public int Width { get { return EditWidth; } set { EditWidth = value; OnChanged(); } }
-        public int EditHeight { get; set; }
 
         public event EventHandler EditValueChanged;
 

@@ -68,7 +68,7 @@ namespace DevExpress.XtraBars
         /// <summary>The ribbon whose Items hold this item.</summary>
         internal RibbonControl Ribbon { get; set; }
 
-        internal bool Shown { get { return visibility == BarItemVisibility.Always || visibility == BarItemVisibility.OnlyInRuntime; } }
+        internal bool Shown { get { return visibility == BarItemVisibility.Always; } }
 
         public bool AllowRightClickInMenu { get; set; } = true;
 

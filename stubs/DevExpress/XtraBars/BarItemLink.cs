@@ -10,7 +10,7 @@ namespace DevExpress.XtraBars
         public BarItemLink(BarItem item) { Item = item; }
 
         public BarItem Item { get; private set; }
-        public bool BeginGroup { get { return beginGroup; } set { beginGroup = value; Changed?.Invoke(); } }
+        internal bool BeginGroup { get { return beginGroup; } set { beginGroup = value; Changed?.Invoke(); } }
         /// <summary>The link's own caption (from a LinkPersistInfo), shown instead of the item's when not empty.</summary>
         internal string UserCaption { get; set; }
 

@@ -29,7 +29,6 @@ namespace DevExpress.XtraBars
         public Bar StatusBar { get; set; }
         public object Images { get; set; }
         public object LargeImages { get; set; }
-        public bool AllowCustomization { get; set; } = true;
         public BarManagerCategoryCollection Categories { get; } = new BarManagerCategoryCollection();
         public bool AllowQuickCustomization { get; set; } = true;
 

@@ -8,6 +8,5 @@ namespace DevExpress.XtraBars
         public bool UseWholeRow { get; set; }
         public bool MultiLine { get; set; }
         public bool AllowQuickCustomization { get; set; } = true;
-        public bool DrawSizeGrip { get; set; }
     }
 }

@@ -13,9 +13,8 @@ namespace DevExpress.XtraBars
         }
 
         public BarItem Item { get; set; }
-        public bool BeginGroup { get; set; }
-        public BarLinkUserDefines UserDefine { get; set; }
-        public string UserCaption { get; set; }
-        public BarItemPaintStyle UserPaintStyle { get; set; }
+        internal bool BeginGroup { get; set; }
+        internal BarLinkUserDefines UserDefine { get; set; }
+        internal string UserCaption { get; set; }
     }
 }

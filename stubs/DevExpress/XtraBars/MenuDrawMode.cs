@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraBars.MenuDrawMode, written from this project's callers.
 namespace DevExpress.XtraBars
 {
-    public enum MenuDrawMode { Default, SmallImagesText, LargeImagesText, LargeImagesTextDescription, LargeImagesTextInMenu }
+    public enum MenuDrawMode { Default, LargeImagesTextDescription, LargeImagesTextInMenu }
 }

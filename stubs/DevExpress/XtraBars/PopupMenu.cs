@@ -26,15 +26,13 @@ namespace DevExpress.XtraBars
         public void AddItems(BarItem[] items) { itemLinks.AddRange(items); }
 
         /// <summary>Shows the menu at a screen point.</summary>
-        public void ShowPopup(Point screenPoint)
+        internal void ShowPopup(Point screenPoint)
         {
             var menu = new ContextMenuStrip();
             BarRenderer.Fill(menu.Items, itemLinks, Manager != null ? Manager.Images : Ribbon != null ? Ribbon.Images : null, null, true, false);
             menu.Closed += (s, e) => menu.BeginInvoke((MethodInvoker)menu.Dispose);
             menu.Show(screenPoint);
         }
-
-        public void HidePopup() { }
 
         public void BeginInit() { }
         public void EndInit() { }

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraCharts.NumericFormat, written from this project's callers.
 namespace DevExpress.XtraCharts
 {
-    public enum NumericFormat { General, Scientific, FixedPoint, Currency, Percent, Number }
+    public enum NumericFormat { General, Currency, Percent, Number }
 }

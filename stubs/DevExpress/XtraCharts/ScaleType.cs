@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraCharts.ScaleType, written from this project's callers.
 namespace DevExpress.XtraCharts
 {
-    public enum ScaleType { Qualitative, Numerical, DateTime, Auto }
+    public enum ScaleType { Qualitative, DateTime, Auto }
 }

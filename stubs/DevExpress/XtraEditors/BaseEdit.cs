@@ -121,7 +121,7 @@ namespace DevExpress.XtraEditors
             set { EditValue = value; }
         }
 
-        public bool IsModified { get; set; }
+        internal bool IsModified { get; set; }
 
         public bool ReadOnly { get { return properties.ReadOnly; } set { properties.ReadOnly = value; } }
     }

@@ -28,7 +28,7 @@ namespace DevExpress.XtraEditors
                 BeginInvoke((MethodInvoker)(() => SetValueFromUser(Joined())));
             };
             drop.Click += (s, e) => ShowPopup();
-            popup.Closed += (s, e) => Closed?.Invoke(this, new DevExpress.XtraEditors.Controls.ClosedEventArgs(PopupCloseMode.Normal));
+            popup.Closed += (s, e) => Closed?.Invoke(this, new DevExpress.XtraEditors.Controls.ClosedEventArgs());
             Controls.Add(drop);
             Host(text);
         }
@@ -50,7 +50,7 @@ namespace DevExpress.XtraEditors
             return string.Join(Properties.SeparatorChar + " ", parts);
         }
 
-        public void ShowPopup()
+        internal void ShowPopup()
         {
             showing = true;
             list.Items.Clear();

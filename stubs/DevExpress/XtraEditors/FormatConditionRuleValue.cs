@@ -26,13 +26,9 @@ namespace DevExpress.XtraEditors
             switch (Condition)
             {
                 case FormatCondition.Equal: return ListSource.SameValue(value, Value1);
-                case FormatCondition.NotEqual: return !ListSource.SameValue(value, Value1);
                 case FormatCondition.Less: return Compare(value, Value1) < 0;
                 case FormatCondition.Greater: return Compare(value, Value1) > 0;
-                case FormatCondition.LessOrEqual: return Compare(value, Value1) <= 0;
-                case FormatCondition.GreaterOrEqual: return Compare(value, Value1) >= 0;
                 case FormatCondition.Between: return Compare(value, Value1) >= 0 && Compare(value, Value2) <= 0;
-                case FormatCondition.NotBetween: return Compare(value, Value1) < 0 || Compare(value, Value2) > 0;
                 default: return false;
             }
         }

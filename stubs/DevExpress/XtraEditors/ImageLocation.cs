@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraEditors.ImageLocation, written from this project's callers.
 namespace DevExpress.XtraEditors
 {
-    public enum ImageLocation { Default, TopCenter, TopLeft, TopRight, MiddleCenter, MiddleLeft, MiddleRight, BottomCenter, BottomLeft, BottomRight }
+    public enum ImageLocation { Default, TopCenter, TopLeft, MiddleCenter, MiddleLeft, MiddleRight, BottomCenter, BottomLeft }
 }

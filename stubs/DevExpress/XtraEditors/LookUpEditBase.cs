@@ -28,7 +28,7 @@ namespace DevExpress.XtraEditors
                 SetValueFromUser(entry == null ? null : entry.Key);
             };
             combo.DropDown += (s, e) => Fill();
-            combo.DropDownClosed += (s, e) => Closed?.Invoke(this, new DevExpress.XtraEditors.Controls.ClosedEventArgs(PopupCloseMode.Normal));
+            combo.DropDownClosed += (s, e) => Closed?.Invoke(this, new DevExpress.XtraEditors.Controls.ClosedEventArgs());
             Host(combo);
         }
 
@@ -98,8 +98,6 @@ namespace DevExpress.XtraEditors
         /// <summary>The row of the list the EditValue stands for.</summary>
         public object GetSelectedDataRow() { return Properties.GetDataSourceRowByKeyValue(EditValue); }
 
-        public object GetColumnValue(string fieldName) { return ListSource.Field(GetSelectedDataRow(), fieldName); }
-
         public int ItemIndex
         {
             get { return combo.SelectedIndex; }
@@ -108,7 +106,7 @@ namespace DevExpress.XtraEditors
 
         public event DevExpress.XtraEditors.Controls.ClosedEventHandler Closed;
 
-        public void ShowPopup() { combo.DroppedDown = true; }
+        internal void ShowPopup() { combo.DroppedDown = true; }
         public void ClosePopup() { combo.DroppedDown = false; }
     }
 }

@@ -23,7 +23,7 @@ namespace DevExpress.XtraEditors
 
         public event DevExpress.XtraEditors.Controls.ClosedEventHandler Closed;
 
-        public void ShowPopup()
+        internal void ShowPopup()
         {
             var content = Properties.PopupControl;
             if (content == null) return;
@@ -39,7 +39,7 @@ namespace DevExpress.XtraEditors
                 popup.Items.Clear();
                 if (parent != null) parent.Controls.Add(content);
                 content.Visible = false;
-                Closed?.Invoke(this, new DevExpress.XtraEditors.Controls.ClosedEventArgs(PopupCloseMode.Normal));
+                Closed?.Invoke(this, new DevExpress.XtraEditors.Controls.ClosedEventArgs());
             };
             popup.Show(this, 0, Height);
         }

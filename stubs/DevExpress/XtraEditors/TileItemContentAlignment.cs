@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraEditors.TileItemContentAlignment, written from this project's callers.
 namespace DevExpress.XtraEditors
 {
-    public enum TileItemContentAlignment { Default, TopLeft, TopCenter, TopRight, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, BottomRight, Manual }
+    public enum TileItemContentAlignment { Default, TopLeft, TopCenter, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, Manual }
 }

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraEditors.TileItemImageScaleMode, written from this project's callers.
 namespace DevExpress.XtraEditors
 {
-    public enum TileItemImageScaleMode { Default, NoScale, Squeeze, Stretch, ZoomInside, ZoomOutside, StretchHorizontal, StretchVertical }
+    public enum TileItemImageScaleMode { Default, Squeeze, Stretch, ZoomInside, StretchVertical }
 }

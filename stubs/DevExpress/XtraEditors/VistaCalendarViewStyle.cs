@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraEditors.VistaCalendarViewStyle, written from this project's callers.
 namespace DevExpress.XtraEditors
 {
-    public enum VistaCalendarViewStyle { Default, MonthView, YearView, YearsGroupView, CenturyView, QuarterView, All }
+    public enum VistaCalendarViewStyle { Default, YearsGroupView, CenturyView, All }
 }

@@ -6,7 +6,7 @@ namespace DevExpress.XtraEditors
     {
         public string Caption { get; set; }
         public string Prompt { get; set; }
-        public object DefaultResponse { get; set; }
+        internal object DefaultResponse { get; set; }
         public BaseEdit Editor { get; set; }
         public System.Windows.Forms.IWin32Window Owner { get; set; }
     }

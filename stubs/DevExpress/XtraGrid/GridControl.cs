@@ -10,8 +10,8 @@ namespace DevExpress.XtraGrid
     /// <summary>A data grid: shows DataSource through its MainView, using a hosted WinForms DataGridView.</summary>
     public class GridControl : Control, ISupportInitialize
     {
-        public const int InvalidRowHandle = int.MinValue;
-        public const int NewItemRowHandle = int.MinValue + 1;
+        internal const int InvalidRowHandle = int.MinValue;
+        internal const int NewItemRowHandle = int.MinValue + 1;
 
         readonly DataGridView table = new DataGridView();
         readonly Label caption = new Label { Dock = DockStyle.Top, Height = 22, TextAlign = System.Drawing.ContentAlignment.MiddleCenter, Visible = false };
@@ -119,8 +119,6 @@ namespace DevExpress.XtraGrid
         public ViewCollection ViewCollection { get; } = new ViewCollection();
 
         public XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new XtraEditors.Repository.RepositoryItemCollection();
-
-        public bool UseEmbeddedNavigator { get; set; }
         public object MenuManager { get; set; }
         public GridLevelNode LevelTree { get; } = new GridLevelNode();
 
@@ -210,8 +208,6 @@ namespace DevExpress.XtraGrid
         }
 
         public void RefreshDataSource() { if (mainView != null) mainView.RefreshData(); }
-
-        public void ForceInitialize() { Rebind(); }
 
         public void BeginUpdate() { initializing++; }
 

@@ -9,7 +9,7 @@ namespace DevExpress.XtraGrid
     {
         public string Name { get; set; }
         public GridColumn Column { get; set; }
-        public GridColumn ColumnApplyTo { get; set; }
+        internal GridColumn ColumnApplyTo { get; set; }
         public bool ApplyToRow { get; set; }
         public FormatConditionRuleBase Rule { get; set; }
         public bool Enabled { get; set; } = true;

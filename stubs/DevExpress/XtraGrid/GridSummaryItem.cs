@@ -49,7 +49,7 @@ namespace DevExpress.XtraGrid
             }
         }
 
-        public string GetDisplayText(object value)
+        internal string GetDisplayText(object value)
         {
             if (string.IsNullOrEmpty(DisplayFormat)) return Convert.ToString(value);
             try { return DisplayFormat.Contains("{") ? string.Format(DisplayFormat, value) : string.Format("{0:" + DisplayFormat + "}", value); }

@@ -51,7 +51,7 @@ namespace DevExpress.XtraLayout
         public LayoutVisibility Visibility { get { return visibility; } set { visibility = value; Relayout(); } }
 
         /// <summary>Whether the item is shown (its visibility and its groups').</summary>
-        public bool Visible { get { return (visibility == LayoutVisibility.Always || visibility == LayoutVisibility.OnlyInRuntime) && (Parent == null || Parent.Visible); } }
+        public bool Visible { get { return visibility == LayoutVisibility.Always && (Parent == null || Parent.Visible); } }
 
         public Padding Padding { get; set; } = new Padding(2);
         public Padding Spacing { get; set; }

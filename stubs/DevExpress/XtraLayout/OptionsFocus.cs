@@ -4,7 +4,5 @@ namespace DevExpress.XtraLayout
     public class OptionsFocus
     {
         public bool EnableAutoTabOrder { get; set; } = true;
-        public bool AllowFocusGroups { get; set; } = true;
-        public bool AllowFocusControlOnLabelClick { get; set; }
     }
 }

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraLayout.SizeConstraintsType, written from this project's callers.
 namespace DevExpress.XtraLayout
 {
-    public enum SizeConstraintsType { Default, Custom, SupportHorzAlignment }
+    public enum SizeConstraintsType { Default, Custom }
 }

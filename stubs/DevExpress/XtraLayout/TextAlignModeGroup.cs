@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraLayout.TextAlignModeGroup, written from this project's callers.
 namespace DevExpress.XtraLayout
 {
-    public enum TextAlignModeGroup { UseParentOptions, AlignLocal, AutoSize, CustomSize, AlignWithChildren }
+    public enum TextAlignModeGroup { UseParentOptions, AutoSize, CustomSize }
 }

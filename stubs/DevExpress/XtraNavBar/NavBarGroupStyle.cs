@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraNavBar.NavBarGroupStyle, written from this project's callers.
 namespace DevExpress.XtraNavBar
 {
-    public enum NavBarGroupStyle { Default, LargeIconsText, SmallIconsText, LargeIconsList, SmallIconsList, ControlContainer }
+    public enum NavBarGroupStyle { Default, SmallIconsList }
 }

@@ -7,7 +7,5 @@ namespace DevExpress.XtraNavBar
         internal NavBarHitInfo(NavBarGroup group, NavBarItemLink link) { Group = group; Link = link; }
         public NavBarGroup Group { get; private set; }
         public NavBarItemLink Link { get; private set; }
-        public bool InLink { get { return Link != null; } }
-        public bool InGroup { get { return Group != null; } }
     }
 }

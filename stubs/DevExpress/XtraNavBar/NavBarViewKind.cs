@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraNavBar.NavBarViewKind, written from this project's callers.
 namespace DevExpress.XtraNavBar
 {
-    public enum NavBarViewKind { Default, ExplorerBar, SideBar, NavigationPane }
+    public enum NavBarViewKind { Default, NavigationPane }
 }

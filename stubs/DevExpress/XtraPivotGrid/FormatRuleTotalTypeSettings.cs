@@ -4,8 +4,8 @@ namespace DevExpress.XtraPivotGrid
     /// <summary>Which cells (data, totals, grand totals) a pivot format rule applies to.</summary>
     public class FormatRuleTotalTypeSettings
     {
-        public bool ApplyToCell { get; set; } = true;
-        public bool ApplyToTotalCell { get; set; }
-        public bool ApplyToGrandTotalCell { get; set; }
+        internal bool ApplyToCell { get; set; } = true;
+        internal bool ApplyToTotalCell { get; set; }
+        internal bool ApplyToGrandTotalCell { get; set; }
     }
 }

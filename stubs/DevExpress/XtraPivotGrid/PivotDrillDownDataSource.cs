@@ -25,6 +25,7 @@ namespace DevExpress.XtraPivotGrid
         public object this[int index] { get { return records[index]; } set { throw new NotSupportedException(); } }
 
         public PropertyDescriptorCollection GetItemProperties(PropertyDescriptor[] listAccessors) { return fields; }
+
         public string GetListName(PropertyDescriptor[] listAccessors) { return ""; }
 
         public int Count { get { return records.Count; } }

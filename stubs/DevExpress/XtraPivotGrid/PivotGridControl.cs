@@ -56,7 +56,7 @@ namespace DevExpress.XtraPivotGrid
         public event PivotCustomDrawCellEventHandler CustomDrawCell;
         public event PivotCellDisplayTextEventHandler CustomCellDisplayText;
         public event PivotCellEventHandler CellDoubleClick;
-        public event PivotCellEventHandler CellClick;
+        internal event PivotCellEventHandler CellClick;
         public event EventHandler FocusedCellChanged;
         public event PivotFieldDisplayTextEventHandler FieldValueDisplayText;
         public event PivotCellValueEventHandler CustomCellValue;

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraPrinting.XlsxExportMode, written from this project's callers.
 namespace DevExpress.XtraPrinting
 {
-    public enum XlsxExportMode { SingleFile, SingleFilePageByPage, DifferentFiles }
+    public enum XlsxExportMode { SingleFile }
 }

@@ -71,12 +71,6 @@ namespace DevExpress.XtraSplashScreen
             if (w != null) { w.SetDescription(description); Paint(); }
         }
 
-        public void SendCommand(Enum cmd, object arg)
-        {
-            var w = form as WaitForm;
-            if (w != null) { w.ProcessCommand(cmd, arg); Paint(); }
-        }
-
         void Paint()
         {
             if (form != null && !form.IsDisposed) form.Refresh();

@@ -41,12 +41,6 @@ namespace DevExpress.XtraTreeList
         public string PreviewFieldName { get; set; }
         public object DataSource { get { return dataSource; } set { dataSource = value; Build(); } }
 
-        public TreeListNode FocusedNode
-        {
-            get { return focused; }
-            set { tree.SelectedNode = value == null ? null : value.View; }
-        }
-
         public event FocusedNodeChangedEventHandler FocusedNodeChanged;
 
         public object GetDataRecordByNode(TreeListNode node)

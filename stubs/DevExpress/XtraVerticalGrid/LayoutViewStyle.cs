@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraVerticalGrid.LayoutViewStyle, written from this project's callers.
 namespace DevExpress.XtraVerticalGrid
 {
-    public enum LayoutViewStyle { BandsView, SingleRecordView, MultiRecordView }
+    public enum LayoutViewStyle { SingleRecordView, MultiRecordView }
 }

@@ -41,10 +41,10 @@ namespace DevExpress.XtraWizard
             set { selected = value; ShowPage(); SelectedPageChanged?.Invoke(this, EventArgs.Empty); }
         }
 
-        public int SelectedPageIndex { get { return pages.IndexOf(selected); } set { if (value >= 0 && value < pages.Count) SelectedPage = pages[value]; } }
+        internal int SelectedPageIndex { get { return pages.IndexOf(selected); } set { if (value >= 0 && value < pages.Count) SelectedPage = pages[value]; } }
 
         public event CancelEventHandler FinishClick;
-        public event CancelEventHandler CancelClick;
+        internal event CancelEventHandler CancelClick;
         public event EventHandler SelectedPageChanged;
 
         void Move(int step)

@@ -35,12 +35,6 @@ namespace DevExpress.XtraBars.Navigation
             }
         }
 
-        public int SelectedPageIndex
-        {
-            get { return selected == null ? -1 : pages.IndexOf(selected); }
-            set { if (value >= 0 && value < pages.Count) SelectedPage = pages[value]; }
-        }
-
         public event EventHandler SelectedPageChanged;
 
         internal void Build()

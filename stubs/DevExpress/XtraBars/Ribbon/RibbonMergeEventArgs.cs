@@ -5,7 +5,5 @@ namespace DevExpress.XtraBars.Ribbon
 {
     public class RibbonMergeEventArgs : EventArgs
     {
-        public RibbonMergeEventArgs(RibbonControl mergedChild) { MergedChild = mergedChild; }
-        public RibbonControl MergedChild { get; private set; }
     }
 }

@@ -23,10 +23,8 @@ namespace DevExpress.XtraBars.Ribbon
         public BarItemVisibility Visibility
         {
             get { return visible ? BarItemVisibility.Always : BarItemVisibility.Never; }
-            set { Visible = value == BarItemVisibility.Always || value == BarItemVisibility.OnlyInRuntime; }
+            set { Visible = value == BarItemVisibility.Always; }
         }
-
-        public bool ShowCaptionButton { get; set; } = true;
         public bool AllowTextClipping { get; set; } = true;
         public object Tag { get; set; }
     }

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraEditors.Controls.CheckStyles, written from this project's callers.
 namespace DevExpress.XtraEditors.Controls
 {
-    public enum CheckStyles { Standard, Default, Glyph16, Style1, Style2, Style3, Style4, Style5, Style6, Style7, Style8, Style9, Style10, Style11, Style12, Style13, Style14, Style15, Style16, UserDefined, Radio, Custom, Style, Glyph, X }
+    public enum CheckStyles { Standard, Default, Glyph16, Style1, Style2, Style6, Style14, Style15, Style16, UserDefined, Radio, Custom, Style, Glyph, X }
 }

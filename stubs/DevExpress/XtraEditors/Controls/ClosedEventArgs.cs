@@ -5,7 +5,5 @@ namespace DevExpress.XtraEditors.Controls
 {
     public class ClosedEventArgs : EventArgs
     {
-        public ClosedEventArgs(PopupCloseMode closeMode) { CloseMode = closeMode; }
-        public PopupCloseMode CloseMode { get; private set; }
     }
 }

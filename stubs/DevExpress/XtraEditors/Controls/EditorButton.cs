@@ -39,7 +39,7 @@ namespace DevExpress.XtraEditors.Controls
         }
 
         public int Width { get; set; } = -1;
-        public bool IsLeft { get; set; }
+        internal bool IsLeft { get; set; }
         public EditorButtonImageOptions ImageOptions { get; private set; } = new EditorButtonImageOptions();
         public DevExpress.Utils.SuperToolTip SuperTip { get; set; }
 

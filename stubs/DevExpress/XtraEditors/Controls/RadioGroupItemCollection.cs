@@ -14,7 +14,7 @@ namespace DevExpress.XtraEditors.Controls
             Changed?.Invoke(this, EventArgs.Empty);
         }
 
-        public int GetItemIndexByValue(object value)
+        internal int GetItemIndexByValue(object value)
         {
             for (int i = 0; i < Count; i++) if (ListSource.SameValue(this[i].Value, value)) return i;
             return -1;

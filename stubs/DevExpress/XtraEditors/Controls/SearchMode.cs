@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraEditors.Controls.SearchMode, written from this project's callers.
 namespace DevExpress.XtraEditors.Controls
 {
-    public enum SearchMode { AutoFilter, AutoComplete, OnlyInPopup, AutoSearch }
+    public enum SearchMode { AutoFilter, AutoComplete }
 }

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraEditors.Mask.AutoCompleteType, written from this project's callers.
 namespace DevExpress.XtraEditors.Mask
 {
-    public enum AutoCompleteType { Default, None, Strong, Optimistic }
+    public enum AutoCompleteType { Default, None, Strong }
 }

@@ -8,10 +8,8 @@ namespace DevExpress.XtraEditors.Mask
         public MaskType MaskType { get; set; }
         public string EditMask { get; set; } = "";
         public bool UseMaskAsDisplayFormat { get; set; }
-        public bool IgnoreMaskBlank { get; set; } = true;
         public bool ShowPlaceHolders { get; set; } = true;
         public char PlaceHolder { get; set; } = '_';
-        public bool SaveLiteral { get; set; } = true;
         public bool BeepOnError { get; set; }
         public AutoCompleteType AutoComplete { get; set; }
     }

@@ -18,7 +18,7 @@ namespace DevExpress.XtraEditors.Repository
         }
 
         /// <summary>The editor whose Properties these are; null for a grid column's editor.</summary>
-        public BaseEdit OwnerEdit { get; internal set; }
+        internal BaseEdit OwnerEdit { get; set; }
 
         /// <summary>Called when a setting the editor shows has changed.</summary>
         protected void Refresh()
@@ -61,7 +61,6 @@ namespace DevExpress.XtraEditors.Repository
         public object Tag { get; set; }
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
         public AppearanceObject AppearanceReadOnly { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceDisabled { get; } = new AppearanceObject();
         public AppearanceObject AppearanceFocused { get; } = new AppearanceObject();
         public FormatInfo DisplayFormat { get; } = new FormatInfo();
         public FormatInfo EditFormat { get; } = new FormatInfo();

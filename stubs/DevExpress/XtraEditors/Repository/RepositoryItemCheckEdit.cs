@@ -5,7 +5,7 @@ namespace DevExpress.XtraEditors.Repository
     public class RepositoryItemCheckEdit : RepositoryItem
     {
         string caption = "";
-        object valueChecked = true, valueUnchecked = false, valueGrayed;
+        object valueChecked = true, valueUnchecked = false;
 
         public DevExpress.XtraEditors.Controls.CheckStyles CheckStyle { get; set; }
         public DevExpress.XtraEditors.Controls.StyleIndeterminate NullStyle { get; set; }
@@ -20,7 +20,6 @@ namespace DevExpress.XtraEditors.Repository
         public string Caption { get { return caption; } set { caption = value; Refresh(); } }
         public object ValueChecked { get { return valueChecked; } set { valueChecked = value; Refresh(); } }
         public object ValueUnchecked { get { return valueUnchecked; } set { valueUnchecked = value; Refresh(); } }
-        public object ValueGrayed { get { return valueGrayed; } set { valueGrayed = value; Refresh(); } }
         public bool AutoWidth { get; set; }
 
         public event System.EventHandler CheckedChanged;

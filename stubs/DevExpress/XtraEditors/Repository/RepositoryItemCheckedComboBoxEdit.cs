@@ -8,10 +8,9 @@ namespace DevExpress.XtraEditors.Repository
         public RepositoryItemCheckedComboBoxEdit() { Items.Changed += (s, e) => Refresh(); }
 
         public CheckedListBoxItemCollection Items { get; } = new CheckedListBoxItemCollection();
-        public char SeparatorChar { get; set; } = ',';
+        internal char SeparatorChar { get; set; } = ',';
         public object DataSource { get; set; }
         public string DisplayMember { get; set; }
         public string ValueMember { get; set; }
-        public bool SelectAllItemVisible { get; set; } = true;
     }
 }

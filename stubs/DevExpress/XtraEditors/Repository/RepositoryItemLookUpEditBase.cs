@@ -24,17 +24,12 @@ namespace DevExpress.XtraEditors.Repository
         }
 
         /// <summary>The row whose ValueMember equals the value, or null.</summary>
-        public object GetDataSourceRowByKeyValue(object keyValue)
+        internal object GetDataSourceRowByKeyValue(object keyValue)
         {
             foreach (object row in Rows())
                 if (ListSource.SameValue(KeyOf(row), keyValue)) return row;
             return null;
         }
 
-        public object GetDisplayValueByKeyValue(object keyValue)
-        {
-            object row = GetDataSourceRowByKeyValue(keyValue);
-            return row == null ? null : ListSource.Field(row, displayMember);
-        }
     }
 }

@@ -8,7 +8,6 @@ namespace DevExpress.XtraEditors.Repository
         public int Minimum { get { return minimum; } set { minimum = value; Refresh(); } }
         public int Maximum { get { return maximum; } set { maximum = value; Refresh(); } }
         public int Step { get { return step; } set { step = value; Refresh(); } }
-        public System.Drawing.Color StartColor { get; set; }
         public System.Drawing.Color EndColor { get; set; }
 
     }

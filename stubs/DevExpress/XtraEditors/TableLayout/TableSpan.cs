@@ -5,7 +5,6 @@ namespace DevExpress.XtraEditors.TableLayout
     {
         public int RowIndex { get; set; }
         public int ColumnIndex { get; set; }
-        public int RowSpan { get; set; } = 1;
         public int ColumnSpan { get; set; } = 1;
     }
 }

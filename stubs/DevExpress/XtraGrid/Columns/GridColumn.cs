@@ -33,7 +33,6 @@ namespace DevExpress.XtraGrid.Columns
         public string Name { get; set; }
         public string FieldName { get { return fieldName; } set { fieldName = value ?? ""; Changed(); } }
         public string Caption { get { return string.IsNullOrEmpty(caption) ? fieldName : caption; } set { caption = value; Changed(); } }
-        public string CustomizationCaption { get; set; }
         public string ToolTip { get; set; }
         public object Tag { get; set; }
 
@@ -105,7 +104,7 @@ namespace DevExpress.XtraGrid.Columns
                 sortOrder = value;
                 var g = View as Views.Grid.GridView;
                 if (g == null) return;
-                g.SortInfo.ClearAndAddRange(value == DevExpress.Data.ColumnSortOrder.None ? new GridColumnSortInfo[0] : new[] { new GridColumnSortInfo(this, value) });
+                g.SortInfo.ClearAndAddRange(value == DevExpress.Data.ColumnSortOrder.None ? new GridColumnSortInfo[0] : new[] { new GridColumnSortInfo(this, value) }, 0);
             }
         }
 

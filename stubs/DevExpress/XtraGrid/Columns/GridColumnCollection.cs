@@ -19,7 +19,7 @@ namespace DevExpress.XtraGrid.Columns
             return null;
         }
 
-        public GridColumn ColumnByName(string name)
+        internal GridColumn ColumnByName(string name)
         {
             foreach (var c in this) if (c.Name == name) return c;
             return null;
@@ -34,16 +34,6 @@ namespace DevExpress.XtraGrid.Columns
         {
             var c = new GridColumn { FieldName = fieldName };
             Add(c);
-            return c;
-        }
-
-        public GridColumn AddVisible(string fieldName) { return AddVisible(fieldName, fieldName); }
-
-        public GridColumn AddVisible(string fieldName, string caption)
-        {
-            var c = new GridColumn { FieldName = fieldName, Caption = caption };
-            Add(c);
-            c.Visible = true;
             return c;
         }
 

@@ -8,9 +8,7 @@ namespace DevExpress.XtraGrid.Columns
     {
         internal System.Action Changed;
 
-        public void ClearAndAddRange(GridColumnSortInfo[] infos) { ClearAndAddRange(infos, 0); }
-
-        public void ClearAndAddRange(GridColumnSortInfo[] infos, int groupCount)
+        internal void ClearAndAddRange(GridColumnSortInfo[] infos, int groupCount)
         {
             Items.Clear();
             foreach (var i in infos) Items.Add(i);

@@ -19,7 +19,6 @@ namespace DevExpress.XtraTreeList.Nodes
         public int Id { get; private set; }
         public List<TreeListNode> Nodes { get; } = new List<TreeListNode>();
         public object Tag { get; set; }
-        public bool HasChildren { get { return Nodes.Count > 0; } }
 
         public bool Expanded
         {
@@ -29,6 +28,6 @@ namespace DevExpress.XtraTreeList.Nodes
 
         public object GetValue(object column) { return TreeList.ValueOf(Record, column); }
 
-        public string GetDisplayText(object column) { return System.Convert.ToString(GetValue(column)); }
+        internal string GetDisplayText(object column) { return System.Convert.ToString(GetValue(column)); }
     }
 }

@@ -6,8 +6,7 @@ namespace DevExpress.XtraGrid.Views.BandedGrid
     /// <summary>A grid column under a band.</summary>
     public class BandedGridColumn : GridColumn
     {
-        public GridBand OwnerBand { get; set; }
+        internal GridBand OwnerBand { get; set; }
         public int RowIndex { get; set; }
-        public int ColVIndex { get; set; }
     }
 }

@@ -10,11 +10,5 @@ namespace DevExpress.XtraGrid.Views.BandedGrid
             foreach (var b in bands) Add(b);
         }
 
-        public GridBand AddBand(string caption)
-        {
-            var b = new GridBand { Caption = caption };
-            Add(b);
-            return b;
-        }
     }
 }

@@ -44,14 +44,10 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public virtual void RefreshData() { Bind(); }
 
-        public void LayoutChanged() { Bind(); }
-
-        public bool IsFocusedView { get { return Table != null && Table.ContainsFocus; } }
-
         public event EventHandler Click;
         public event EventHandler DoubleClick;
         public event KeyEventHandler KeyDown;
-        public event KeyEventHandler KeyUp;
+        internal event KeyEventHandler KeyUp;
         public event KeyPressEventHandler KeyPress;
         public event MouseEventHandler MouseDown;
         public event MouseEventHandler MouseUp;

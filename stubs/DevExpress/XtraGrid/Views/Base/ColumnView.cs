@@ -130,14 +130,6 @@ namespace DevExpress.XtraGrid.Views.Base
         /// <summary>Sets the DataGridView's behaviour from the view's options.</summary>
         internal virtual void ConfigureTable(DataGridView table) { }
 
-        public void PopulateColumns()
-        {
-            BeginUpdate();
-            columns.Clear();
-            PopulateColumnsCore();
-            EndUpdate();
-        }
-
         void PopulateColumnsCore()
         {
             int i = 0;
@@ -296,12 +288,8 @@ namespace DevExpress.XtraGrid.Views.Base
             CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(h, columns.ColumnByFieldName(fieldName), value));
         }
 
-        public void SetFocusedRowCellValue(GridColumn column, object value) { SetRowCellValue(FocusedRowHandle, column, value); }
-
-        public void SetFocusedRowCellValue(string fieldName, object value) { SetRowCellValue(FocusedRowHandle, fieldName, value); }
-
         /// <summary>The index of the row in the data source's own list.</summary>
-        public int GetDataSourceRowIndex(int rowHandle)
+        internal int GetDataSourceRowIndex(int rowHandle)
         {
             object row = GetRow(rowHandle);
             if (row == null) return -1;
@@ -428,9 +416,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public void SelectAll() { if (Table != null) Table.SelectAll(); }
 
         public void MoveFirst() { FocusedRowHandle = 0; }
-        public void MoveLast() { FocusedRowHandle = source.Count - 1; }
         public void MoveNext() { if (FocusedRowHandle + 1 < source.Count) FocusedRowHandle = FocusedRowHandle + 1; }
-        public void MovePrev() { if (FocusedRowHandle > 0) FocusedRowHandle = FocusedRowHandle - 1; }
 
         // ----- editing -----
 
@@ -448,12 +434,6 @@ namespace DevExpress.XtraGrid.Views.Base
             if (IsValidRowHandle(rowHandle)) source.RemoveAt(rowHandle);
         }
 
-        public void DeleteSelectedRows()
-        {
-            var rows = GetSelectedRows();
-            for (int i = rows.Length - 1; i >= 0; i--) source.RemoveAt(rows[i]);
-        }
-
         public bool PostEditor()
         {
             var t = Table;
@@ -467,13 +447,7 @@ namespace DevExpress.XtraGrid.Views.Base
             return true;
         }
 
-        public void CloseEditor() { PostEditor(); }
-
         public void ShowEditor() { if (Table != null) Table.BeginEdit(true); }
-
-        public void HideEditor() { if (Table != null) Table.CancelEdit(); }
-
-        public void CancelUpdateCurrentRow() { if (Table != null) Table.CancelEdit(); source.CancelEdit(); }
 
         public override void RefreshData()
         {
@@ -482,15 +456,10 @@ namespace DevExpress.XtraGrid.Views.Base
             if (GridControl != null) GridControl.ShowParts();
         }
 
-        public void RefreshRow(int rowHandle)
-        {
-            if (Table != null && rowHandle >= 0 && rowHandle < Table.RowCount) Table.InvalidateRow(rowHandle);
-        }
-
         // ----- filter -----
 
         /// <summary>A filter in the data's own expression syntax (DataView.RowFilter for tables).</summary>
-        public string ActiveFilterString
+        internal string ActiveFilterString
         {
             get { return activeFilterString; }
             set { activeFilterString = value ?? ""; ApplyFilter(); }
@@ -502,8 +471,6 @@ namespace DevExpress.XtraGrid.Views.Base
             catch (Exception ex) when (ex is EvaluateException || ex is SyntaxErrorException || ex is NotSupportedException) { source.Filter = null; }
             ColumnFilterChanged?.Invoke(this, EventArgs.Empty);
         }
-
-        public void ClearColumnsFilter() { ActiveFilterString = ""; }
 
         /// <summary>Hides the rows that CustomRowFilter handlers reject.</summary>
         internal void ApplyRowFilter()
@@ -567,11 +534,11 @@ namespace DevExpress.XtraGrid.Views.Base
         }
 
         internal void RaiseValidatingEditor(DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventArgs e) { ValidatingEditor?.Invoke(this, e); }
-        public event CellValueChangedEventHandler CellValueChanged;
+        internal event CellValueChangedEventHandler CellValueChanged;
         public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;
         public event CustomColumnDataEventHandler CustomUnboundColumnData;
-        public event EventHandler ColumnFilterChanged;
-        public event Grid.InitNewRowEventHandler InitNewRow;
+        internal event EventHandler ColumnFilterChanged;
+        internal event Grid.InitNewRowEventHandler InitNewRow;
 
         internal void RaiseCellValueChanged(CellValueChangedEventArgs e) { CellValueChanged?.Invoke(this, e); }
         internal bool HasCustomDisplayText { get { return CustomColumnDisplayText != null; } }

@@ -8,9 +8,7 @@ namespace DevExpress.XtraGrid.Views.Base
         bool alwaysVisible;
 
         public bool AlwaysVisible { get { return alwaysVisible; } set { alwaysVisible = value; Changed?.Invoke(); } }
-        public bool AllowFindPanel { get; set; } = true;
         public bool ShowCloseButton { get; set; } = true;
-        public string FindNullPrompt { get; set; }
         public DevExpress.XtraEditors.FindMode FindMode { get; set; }
 
     }

@@ -12,10 +12,10 @@ namespace DevExpress.XtraGrid.Views.Base
             Column = column; ListSourceRowIndex = listSourceRowIndex; Row = row; Value = value; IsGetData = isGetData;
         }
         public GridColumn Column { get; private set; }
-        public int ListSourceRowIndex { get; private set; }
+        internal int ListSourceRowIndex { get; private set; }
         public object Row { get; private set; }
         public object Value { get; set; }
         public bool IsGetData { get; private set; }
-        public bool IsSetData { get { return !IsGetData; } }
+        internal bool IsSetData { get { return !IsGetData; } }
     }
 }

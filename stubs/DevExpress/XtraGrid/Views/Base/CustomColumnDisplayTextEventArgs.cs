@@ -11,7 +11,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             ListSourceRowIndex = listSourceRowIndex; Column = column; Value = value; DisplayText = displayText;
         }
-        public int ListSourceRowIndex { get; private set; }
+        internal int ListSourceRowIndex { get; private set; }
         public GridColumn Column { get; private set; }
         public object Value { get; private set; }
         public string DisplayText { get; set; }

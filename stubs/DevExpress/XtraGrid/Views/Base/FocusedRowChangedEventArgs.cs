@@ -10,7 +10,7 @@ namespace DevExpress.XtraGrid.Views.Base
             PrevFocusedRowHandle = prevFocusedRowHandle;
             FocusedRowHandle = focusedRowHandle;
         }
-        public int PrevFocusedRowHandle { get; private set; }
+        internal int PrevFocusedRowHandle { get; private set; }
         public int FocusedRowHandle { get; private set; }
     }
 }

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum, written from this project's callers.
 namespace DevExpress.XtraGrid.Views.Base
 {
-    public enum ShowButtonModeEnum { Default, ShowAlways, ShowForFocusedRow, ShowForFocusedCell, ShowOnlyInEditor }
+    public enum ShowButtonModeEnum { Default, ShowAlways }
 }

@@ -8,9 +8,8 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         public bool AllowSort { get { return allowSort; } set { allowSort = value; Changed?.Invoke(); } }
         public bool AllowColumnResizing { get { return allowColumnResizing; } set { allowColumnResizing = value; Changed?.Invoke(); } }
-        public bool AllowColumnMoving { get { return allowColumnMoving; } set { allowColumnMoving = value; Changed?.Invoke(); } }
+        internal bool AllowColumnMoving { get { return allowColumnMoving; } set { allowColumnMoving = value; Changed?.Invoke(); } }
         public bool AllowFilter { get; set; } = true;
         public bool AllowGroup { get; set; } = true;
-        public bool AllowQuickHideColumns { get; set; } = true;
     }
 }

@@ -4,10 +4,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     public class GridOptionsFilter
     {
         public bool AllowFilterEditor { get; set; } = true;
-        public bool AllowColumnMRUFilterList { get; set; } = true;
-        public bool AllowMRUFilterList { get; set; } = true;
-        public bool ShowAllTableValuesInFilterPopup { get; set; }
-        public bool UseNewCustomFilterDialog { get; set; }
         public int MRUFilterListPopupCount { get; set; } = 5;
         public int MRUFilterListCount { get; set; } = 10;
         public int MRUColumnFilterListCount { get; set; } = 5;

@@ -4,8 +4,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     /// <summary>Which context menus a grid view offers (the stand-in offers none).</summary>
     public class GridOptionsMenu
     {
-        public bool EnableColumnMenu { get; set; } = true;
-        public bool EnableFooterMenu { get; set; } = true;
         public bool EnableGroupPanelMenu { get; set; } = true;
         public bool ShowAddNewSummaryItem { get; set; }
         public bool ShowAutoFilterRowItem { get; set; } = true;

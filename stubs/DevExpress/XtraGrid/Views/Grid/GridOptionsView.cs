@@ -7,7 +7,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         bool columnAutoWidth = true, showIndicator = true, showColumnHeaders = true;
 
         public bool ColumnAutoWidth { get { return columnAutoWidth; } set { columnAutoWidth = value; Changed?.Invoke(); } }
-        public bool ShowIndicator { get { return showIndicator; } set { showIndicator = value; Changed?.Invoke(); } }
+        internal bool ShowIndicator { get { return showIndicator; } set { showIndicator = value; Changed?.Invoke(); } }
         public bool ShowColumnHeaders { get { return showColumnHeaders; } set { showColumnHeaders = value; Changed?.Invoke(); } }
         public bool ShowGroupPanel { get; set; } = true;
         public bool ShowFooter { get; set; }

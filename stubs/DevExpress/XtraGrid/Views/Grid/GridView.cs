@@ -47,7 +47,7 @@ namespace DevExpress.XtraGrid.Views.Grid
             t.AllowUserToAddRows = false;
             t.AllowUserToDeleteRows = false;
             t.MultiSelect = optionsSelection.MultiSelect;
-            t.SelectionMode = optionsSelection.MultiSelectMode == GridMultiSelectMode.CellSelect ? DataGridViewSelectionMode.CellSelect : DataGridViewSelectionMode.FullRowSelect;
+            t.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             t.AllowUserToResizeColumns = OptionsCustomization.AllowColumnResizing;
             t.AllowUserToOrderColumns = OptionsCustomization.AllowColumnMoving;
             if (!OptionsCustomization.AllowSort) foreach (DataGridViewColumn c in t.Columns) c.SortMode = DataGridViewColumnSortMode.NotSortable;

@@ -9,7 +9,6 @@ namespace DevExpress.XtraGrid.Views.Tile
         public int RowIndex { get; set; }
         public TileItemImageOptions ImageOptions { get; } = new TileItemImageOptions();
         public bool StretchVertical { get; set; }
-        public bool StretchHorizontal { get; set; }
         public string Text { get; set; }
         public DevExpress.XtraEditors.TileItemContentAlignment TextAlignment { get; set; }
         public System.Drawing.Point TextLocation { get; set; }

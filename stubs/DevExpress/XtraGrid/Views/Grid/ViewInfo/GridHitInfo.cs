@@ -15,8 +15,8 @@ namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         public GridColumn Column { get; private set; }
         public bool InRow { get; private set; }
         public bool InRowCell { get { return InRow && Column != null; } }
-        public bool InColumn { get; private set; }
-        public bool InColumnPanel { get; private set; }
+        internal bool InColumn { get; private set; }
+        internal bool InColumnPanel { get; private set; }
         public bool InDataRow { get { return InRow; } }
     }
 }
