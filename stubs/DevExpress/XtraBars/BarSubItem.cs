@@ -22,5 +22,7 @@ namespace DevExpress.XtraBars
         public BarItemLink AddItem(BarItem item) { return itemLinks.Add(item); }
 
         public void AddItems(BarItem[] items) { itemLinks.AddRange(items); }
+        public bool ShowMenuCaption { get; set; }
+
     }
 }

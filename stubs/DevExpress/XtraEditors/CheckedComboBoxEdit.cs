@@ -85,5 +85,9 @@ namespace DevExpress.XtraEditors
             drop.Enabled = !Properties.ReadOnly;
             ShowValue();
         }
+
+        /// <summary>Sets EditValue from the checked items.</summary>
+        public void RefreshEditValue() { EditValue = Joined(); }
+
     }
 }

@@ -71,5 +71,7 @@ namespace DevExpress.XtraEditors
             using (var pen = new Pen(SystemColors.ControlDark)) e.Graphics.DrawLine(pen, x, y, Width, y);
         }
 
+        public ImageAlignToText ImageAlignToText { get; set; }
+
     }
 }

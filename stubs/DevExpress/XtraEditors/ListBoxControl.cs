@@ -25,5 +25,8 @@ namespace DevExpress.XtraEditors
             TextRenderer.DrawText(e.Graphics, GetItemText(Items[e.Index]), look.Font ?? e.Font, e.Bounds, look.ForeColor, TextFormatFlags.Left | TextFormatFlags.VerticalCenter);
             e.DrawFocusRectangle();
         }
+
+        public void UnSelectAll() { ClearSelected(); }
+
     }
 }

@@ -45,5 +45,8 @@ namespace DevExpress.XtraEditors
         }
 
         public void ClosePopup() { if (popup != null) popup.Close(); }
+
+        public void CancelPopup() { ClosePopup(); }
+
     }
 }

@@ -83,5 +83,22 @@ namespace DevExpress.XtraLayout
         public bool FillControlToClientArea { get; set; } = true;
         public LayoutItemImageOptions ImageOptions { get; } = new LayoutItemImageOptions();
 
+
+        /// <summary>Places this item beside another (left, right, above or below it) in that item's group.</summary>
+        public void Move(BaseLayoutItem target, DevExpress.XtraLayout.Utils.InsertType insertType)
+        {
+            if (target == null || target.Parent == null) return;
+            if (Parent != null && Parent != target.Parent) Parent.Items.Remove(this);
+            if (Parent == null) target.Parent.Items.Add(this);
+            var t = target.Location;
+            switch (insertType)
+            {
+                case DevExpress.XtraLayout.Utils.InsertType.Left: Location = new Point(t.X - Width, t.Y); break;
+                case DevExpress.XtraLayout.Utils.InsertType.Right: Location = new Point(t.X + target.Width, t.Y); break;
+                case DevExpress.XtraLayout.Utils.InsertType.Top: Location = new Point(t.X, t.Y - Height); break;
+                default: Location = new Point(t.X, t.Y + target.Height); break;
+            }
+        }
+
     }
 }

@@ -286,5 +286,7 @@ namespace DevExpress.XtraPivotGrid
             XtraPrinting.TablePrinter.Preview(Text, headers, rows);
         }
 
+        public void ExportToPdf(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); XtraPrinting.TablePrinter.WritePdf(filePath, h, r); }
+
     }
 }

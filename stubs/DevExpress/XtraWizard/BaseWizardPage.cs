@@ -19,5 +19,14 @@ namespace DevExpress.XtraWizard
             if (!e.Valid && !string.IsNullOrEmpty(e.ErrorText)) MessageBox.Show(e.ErrorText, Text);
             return e.Valid;
         }
+
+        bool allowNext = true, allowBack = true, allowCancel = true;
+
+        internal WizardControl Wizard { get; set; }
+
+        public bool AllowNext { get { return allowNext; } set { allowNext = value; if (Wizard != null) Wizard.ShowPage(); } }
+        public bool AllowBack { get { return allowBack; } set { allowBack = value; if (Wizard != null) Wizard.ShowPage(); } }
+        public bool AllowCancel { get { return allowCancel; } set { allowCancel = value; if (Wizard != null) Wizard.ShowPage(); } }
+
     }
 }

@@ -70,9 +70,10 @@ namespace DevExpress.XtraWizard
                 title.Text = selected.Text + (string.IsNullOrEmpty(selected.DescriptionText) ? "" : Environment.NewLine + selected.DescriptionText);
             }
             int i = pages.IndexOf(selected);
-            back.Enabled = i > 0;
-            next.Enabled = i >= 0 && i < pages.Count - 1;
+            back.Enabled = i > 0 && selected.AllowBack;
+            next.Enabled = i >= 0 && i < pages.Count - 1 && selected.AllowNext;
             finish.Enabled = i == pages.Count - 1;
+            cancel.Enabled = selected == null || selected.AllowCancel;
         }
 
         public void BeginInit() { }

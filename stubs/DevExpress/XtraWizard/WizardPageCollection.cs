@@ -13,6 +13,6 @@ namespace DevExpress.XtraWizard
             foreach (var p in pages) Add(p);
         }
 
-        protected override void InsertItem(int index, BaseWizardPage item) { base.InsertItem(index, item); owner.ShowPage(); }
+        protected override void InsertItem(int index, BaseWizardPage item) { base.InsertItem(index, item); item.Wizard = owner; owner.ShowPage(); }
     }
 }

@@ -12,5 +12,7 @@ namespace DevExpress.XtraEditors.Repository
         public object DataSource { get; set; }
         public string DisplayMember { get; set; }
         public string ValueMember { get; set; }
+        public int DropDownRows { get; set; } = 7;
+
     }
 }

@@ -6,5 +6,7 @@ namespace DevExpress.XtraEditors.Repository
         public PopupContainerControl PopupControl { get; set; }
         public bool ShowPopupCloseButton { get; set; } = true;
         public bool PopupSizeable { get; set; } = true;
+        public System.Drawing.Size PopupFormMinSize { get; set; }
+
     }
 }

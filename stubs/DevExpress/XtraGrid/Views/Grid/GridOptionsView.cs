@@ -27,5 +27,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool ShowErrorPanel { get; set; }
         public NewItemRowPosition NewItemRowPosition { get; set; }
 
+        public DevExpress.Utils.DefaultBoolean ShowHorizontalLines { get; set; }
+
     }
 }

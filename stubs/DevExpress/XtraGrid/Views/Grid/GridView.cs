@@ -268,11 +268,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         /// <summary>Saves the columns' field, caption, place, visibility and width.</summary>
         public void SaveLayoutToXml(string path)
         {
-            var doc = new System.Xml.Linq.XElement("GridLayout");
-            foreach (var c in Columns)
-                doc.Add(new System.Xml.Linq.XElement("Column", new System.Xml.Linq.XAttribute("Name", c.Name ?? ""), new System.Xml.Linq.XAttribute("FieldName", c.FieldName),
-                    new System.Xml.Linq.XAttribute("VisibleIndex", c.VisibleIndex), new System.Xml.Linq.XAttribute("Width", c.Width)));
-            doc.Save(path);
+            using (var s = System.IO.File.Create(path)) SaveLayoutToStream(s);
         }
 
         public void RestoreLayoutFromXml(string path)
@@ -304,6 +300,29 @@ namespace DevExpress.XtraGrid.Views.Grid
             GridColumn column = hit.ColumnIndex >= 0 ? t.Columns[hit.ColumnIndex].Tag as GridColumn : null;
             bool inRow = hit.Type == DataGridViewHitTestType.Cell || hit.Type == DataGridViewHitTestType.RowHeader;
             return new ViewInfo.GridHitInfo(inRow ? hit.RowIndex : GridControl.InvalidRowHandle, column, inRow, hit.Type == DataGridViewHitTestType.ColumnHeader);
+        }
+
+
+        public int DetailHeight { get; set; }
+        public int BestFitMaxRowCount { get; set; } = -1;
+
+        /// <summary>The handle of the row shown at a place (no groups, so the place itself).</summary>
+        public int GetVisibleRowHandle(int rowVisibleIndex) { return IsValidRowHandle(rowVisibleIndex) ? rowVisibleIndex : GridControl.InvalidRowHandle; }
+
+        public int GetChildRowCount(int rowHandle) { return 0; }
+
+        public void BeginSort() { BeginUpdate(); }
+        public void EndSort() { EndUpdate(); }
+
+        public void ClearGrouping() { foreach (var c in Columns) c.GroupIndex = -1; }
+
+        public void SaveLayoutToStream(System.IO.Stream stream)
+        {
+            var doc = new System.Xml.Linq.XElement("GridLayout");
+            foreach (var c in Columns)
+                doc.Add(new System.Xml.Linq.XElement("Column", new System.Xml.Linq.XAttribute("Name", c.Name ?? ""), new System.Xml.Linq.XAttribute("FieldName", c.FieldName),
+                    new System.Xml.Linq.XAttribute("VisibleIndex", c.VisibleIndex), new System.Xml.Linq.XAttribute("Width", c.Width)));
+            doc.Save(stream);
         }
 
     }
