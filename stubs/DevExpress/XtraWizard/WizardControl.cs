@@ -41,10 +41,10 @@ namespace DevExpress.XtraWizard
             set { selected = value; ShowPage(); SelectedPageChanged?.Invoke(this, EventArgs.Empty); }
         }
 
-        public int SelectedPageIndex { get { return pages.IndexOf(selected); } set { if (value >= 0 && value < pages.Count) SelectedPage = pages[value]; } }
+        internal int SelectedPageIndex { get { return pages.IndexOf(selected); } set { if (value >= 0 && value < pages.Count) SelectedPage = pages[value]; } }
 
         public event CancelEventHandler FinishClick;
-        public event CancelEventHandler CancelClick;
+        internal event CancelEventHandler CancelClick;
         public event EventHandler SelectedPageChanged;
 
         void Move(int step)
@@ -70,9 +70,10 @@ namespace DevExpress.XtraWizard
                 title.Text = selected.Text + (string.IsNullOrEmpty(selected.DescriptionText) ? "" : Environment.NewLine + selected.DescriptionText);
             }
             int i = pages.IndexOf(selected);
-            back.Enabled = i > 0;
-            next.Enabled = i >= 0 && i < pages.Count - 1;
+            back.Enabled = i > 0 && selected.AllowBack;
+            next.Enabled = i >= 0 && i < pages.Count - 1 && selected.AllowNext;
             finish.Enabled = i == pages.Count - 1;
+            cancel.Enabled = selected == null || selected.AllowCancel;
         }
 
         public void BeginInit() { }
