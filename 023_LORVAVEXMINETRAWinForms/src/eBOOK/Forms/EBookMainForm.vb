@@ -1,9 +1,0 @@
-Namespace eBook.Forms
-    Partial Class EBookMainForm
-
-        Public Sub New()
-            InitializeComponent()
-        End Sub
-
-    End Class
-End Namespace

@@ -1,0 +1,26 @@
+Imports LORVAVEX.MINETRA.WinForms.ABCP.Forms
+
+''' <summary>
+''' The password change window rates the new password as it is typed.
+''' </summary>
+Public Class ChangePasswordTests
+
+    <Fact>
+    Public Sub StrengthMeterFollowsTheNewPassword()
+        Using window As New xChangePassword With {.UserLogin = "ADMIN"}
+            window.Show()
+            Dim newPassword As Control = window.Controls.Find("NewPass1TextEdit", True).Single()
+            Dim meter As Control = window.Controls.Find("SecurityPanel", True).Single()
+
+            ' Lower case letters only: low.
+            newPassword.Text = "abc"
+            Assert.Equal(Color.Orange, meter.BackColor)
+
+            ' Digits, both cases, letters and digits only, ten characters: very high.
+            newPassword.Text = "Abc123xyzW"
+            Assert.Equal(Color.Green, meter.BackColor)
+            window.Close()
+        End Using
+    End Sub
+
+End Class
