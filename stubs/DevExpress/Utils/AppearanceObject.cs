@@ -70,5 +70,7 @@ namespace DevExpress.Utils
             font = null; foreColor = backColor = backColor2 = borderColor = Color.Empty; image = null;
             OnChanged();
         }
+
+
     }
 }

@@ -31,5 +31,6 @@ namespace DevExpress.XtraBars
         public int EditHeight { get; set; }
 
         public event EventHandler EditValueChanged;
+
     }
 }

@@ -77,5 +77,9 @@ namespace DevExpress.XtraBars
             if (initializing > 0) initializing--;
             Build();
         }
+        public bool TransparentEditorsMode { get; set; }
+        public bool UseAltKeyForMenu { get; set; } = true;
+        public bool UseF10KeyForMenu { get; set; } = true;
+
     }
 }

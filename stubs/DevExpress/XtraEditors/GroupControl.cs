@@ -23,5 +23,10 @@ namespace DevExpress.XtraEditors
         public AppearanceObject Appearance { get { return appearance; } }
         public AppearanceObject AppearanceCaption { get { return appearanceCaption; } }
         public Controls.BorderStyles BorderStyle { get; set; }
+        public ToolTipController ToolTipController { get; set; }
+
+        public GroupStyle GroupStyle { get; set; }
+        public GroupCaptionImageOptions CaptionImageOptions { get; } = new GroupCaptionImageOptions();
+
     }
 }

@@ -13,23 +13,13 @@ namespace DevExpress.XtraEditors
         object imageList;
         int imageIndex = -1;
 
-        readonly SimpleButtonImageOptions imageOptions = new SimpleButtonImageOptions();
-
         public SimpleButton()
         {
             appearance.Changed += (s, e) => appearance.ApplyTo(this);
-            imageOptions.Changed += (s, e) => base.Image = imageOptions.Current;
             TextImageRelation = TextImageRelation.ImageBeforeText;
         }
 
         public AppearanceObject Appearance { get { return appearance; } }
-
-        public SimpleButtonImageOptions ImageOptions { get { return imageOptions; } }
-
-        static readonly ToolTip toolTips = new ToolTip();
-        string toolTip;
-
-        public string ToolTip { get { return toolTip; } set { toolTip = value; toolTips.SetToolTip(this, value); } }
 
         public new object ImageList
         {
@@ -50,5 +40,36 @@ namespace DevExpress.XtraEditors
         }
 
         public IStyleController StyleController { get; set; }
+
+        SimpleButtonImageOptions imageOptions;
+
+        public SimpleButtonImageOptions ImageOptions
+        {
+            get
+            {
+                if (imageOptions == null)
+                {
+                    imageOptions = new SimpleButtonImageOptions();
+                    imageOptions.Changed = () =>
+                    {
+                        Image img = imageOptions.Image ?? ImageCollection.GetImage(imageOptions.ImageList ?? imageList, imageOptions.ImageIndex);
+                        if (img != null) base.Image = img;
+                    };
+                }
+                return imageOptions;
+            }
+        }
+
+        public SuperToolTip SuperTip { get; set; }
+
+
+        public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
+        public ImageLocation ImageLocation { get; set; }
+
+        static readonly ToolTip toolTips = new ToolTip();
+        string toolTip;
+
+        public string ToolTip { get { return toolTip; } set { toolTip = value; toolTips.SetToolTip(this, value); } }
+
     }
 }

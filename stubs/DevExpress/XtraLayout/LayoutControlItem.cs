@@ -70,5 +70,18 @@ namespace DevExpress.XtraLayout
             public static int Min(int a, int b) { return a < b ? a : b; }
             public static int Max(int a, int b) { return a > b ? a : b; }
         }
+
+        public bool Enabled
+        {
+            get { return control == null || control.Enabled; }
+            set { if (control != null) control.Enabled = value; }
+        }
+
+
+
+        public bool TrimClientAreaToControl { get; set; } = true;
+        public bool FillControlToClientArea { get; set; } = true;
+        public LayoutItemImageOptions ImageOptions { get; } = new LayoutItemImageOptions();
+
     }
 }

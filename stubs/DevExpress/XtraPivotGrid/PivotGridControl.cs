@@ -58,6 +58,52 @@ namespace DevExpress.XtraPivotGrid
         public event PivotCellEventHandler CellDoubleClick;
         public event PivotCellEventHandler CellClick;
         public event EventHandler FocusedCellChanged;
+        public event PivotFieldDisplayTextEventHandler FieldValueDisplayText;
+        public event PivotCellValueEventHandler CustomCellValue;
+
+        List<List<object>> shownRows = new List<List<object>>(), shownColumns = new List<List<object>>();
+
+        internal PivotGridField LastRowField { get; private set; }
+
+        public object MenuManager { get; set; }
+
+        /// <summary>The value of a row or column field at an index of the shown rows or columns.</summary>
+        public object GetFieldValue(PivotGridField field, int lastLevelIndex)
+        {
+            if (field == null) return null;
+            var list = field.Area == PivotArea.ColumnArea ? shownColumns : shownRows;
+            return lastLevelIndex >= 0 && lastLevelIndex < list.Count && list[lastLevelIndex].Count > 0 ? XtraEditors.ListSource.Field(list[lastLevelIndex][0], field.FieldName) : null;
+        }
+
+        void Shown(out List<string> headers, out List<object[]> rows)
+        {
+            headers = new List<string>();
+            foreach (DataGridViewColumn c in table.Columns) headers.Add(c.HeaderText);
+            rows = new List<object[]>();
+            foreach (DataGridViewRow r in table.Rows)
+            {
+                var cells = new object[table.Columns.Count];
+                for (int i = 0; i < cells.Length; i++) cells[i] = r.Cells[i].FormattedValue;
+                rows.Add(cells);
+            }
+        }
+
+        public void ExportToXlsx(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); Export.TableWriter.Write(h, r, filePath, "xlsx"); }
+        public void ExportToXls(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); Export.TableWriter.Write(h, r, filePath, "xls"); }
+        public event PivotCustomAppearanceEventHandler CustomAppearance;
+
+        public PivotGridGroupCollection Groups { get; } = new PivotGridGroupCollection();
+        public PivotGridOptionsOLAP OptionsOLAP { get; } = new PivotGridOptionsOLAP();
+        public PivotGridFormatRuleCollection FormatRules { get; } = new PivotGridFormatRuleCollection();
+
+        string ValueText(PivotGridField f, object value, bool isColumn)
+        {
+            string text = f.ValueFormat.GetDisplayText(value);
+            if (FieldValueDisplayText == null) return text;
+            var e = new PivotFieldDisplayTextEventArgs(f, value, text, isColumn);
+            FieldValueDisplayText(this, e);
+            return e.DisplayText;
+        }
 
         public void ExpandAll() { }
         public void CollapseAll() { }
@@ -131,6 +177,7 @@ namespace DevExpress.XtraPivotGrid
             };
             var rowGroups = rowFields.Count > 0 ? groups(rowFields) : new List<List<object>> { records };
             var colGroups = colFields.Count > 0 ? groups(colFields) : new List<List<object>> { records };
+            shownRows = rowGroups; shownColumns = colGroups; LastRowField = rowFields.LastOrDefault();
             bool rowTotal = OptionsView.ShowRowGrandTotals && rowFields.Count > 0;
             bool colTotal = OptionsView.ShowColumnGrandTotals && colFields.Count > 0;
 
@@ -142,7 +189,7 @@ namespace DevExpress.XtraPivotGrid
             foreach (var g in colGroups)
                 foreach (var d in dataFields)
                 {
-                    string head = colFields.Count == 0 ? d.Caption : string.Join(" | ", colFields.Select(f => f.ValueFormat.GetDisplayText(XtraEditors.ListSource.Field(g[0], f.FieldName))));
+                    string head = colFields.Count == 0 ? d.Caption : string.Join(" | ", colFields.Select(f => ValueText(f, XtraEditors.ListSource.Field(g[0], f.FieldName), true)));
                     if (colFields.Count > 0 && dataFields.Count > 1) head += " - " + d.Caption;
                     table.Columns.Add("c" + table.Columns.Count, head);
                     colDefs.Add(Tuple.Create(g, d, false));
@@ -162,12 +209,18 @@ namespace DevExpress.XtraPivotGrid
                 var rowRecords = totalRow ? records : rowGroups[r];
                 var values = new object[table.Columns.Count];
                 for (int i = 0; i < rowFields.Count; i++)
-                    values[i] = totalRow ? (i == 0 ? "Grand Total" : "") : rowFields[i].ValueFormat.GetDisplayText(XtraEditors.ListSource.Field(rowRecords[0], rowFields[i].FieldName));
+                    values[i] = totalRow ? (i == 0 ? "Grand Total" : "") : ValueText(rowFields[i], XtraEditors.ListSource.Field(rowRecords[0], rowFields[i].FieldName), false);
                 for (int c = 0; c < colDefs.Count; c++)
                 {
                     var inCell = colDefs[c].Item3 ? rowRecords : rowRecords.Intersect(colDefs[c].Item1).ToList();
                     var cell = new Cell { Owner = this, DataField = colDefs[c].Item2, Records = inCell, RowIndex = r, ColumnIndex = c, Total = totalRow || colDefs[c].Item3 };
                     cell.Value = inCell.Count == 0 ? null : Summary(cell.DataField, inCell);
+                    if (CustomCellValue != null)
+                    {
+                        var args = new PivotCellValueEventArgs(cell);
+                        CustomCellValue(this, args);
+                        cell.Value = args.Value;
+                    }
                     cells[r, rowFields.Count + c] = cell;
                     values[rowFields.Count + c] = cell.Value;
                 }
@@ -201,12 +254,15 @@ namespace DevExpress.XtraPivotGrid
             e.Value = text;
             e.FormattingApplied = true;
             e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleRight;
-            if (CustomDrawCell != null)
-            {
-                var look = new AppearanceObject();
-                CustomDrawCell(this, new PivotCustomDrawCellEventArgs(cell, look));
-                look.ApplyTo(e.CellStyle);
-            }
+            var look = new AppearanceObject();
+            foreach (var rule in FormatRules)
+                if (rule.Rule != null && (rule.Measure == null || rule.Measure == cell.DataField)
+                    && (cell.Total ? rule.Settings.ApplyToTotalCell || rule.Settings.ApplyToGrandTotalCell : rule.Settings.ApplyToCell)
+                    && rule.Rule.Matches(cell.Value, cell.Records != null && cell.Records.Count > 0 ? cell.Records[0] : null))
+                    look.Assign(rule.Rule.Look);
+            if (CustomAppearance != null) CustomAppearance(this, new PivotCustomAppearanceEventArgs(cell, look));
+            if (CustomDrawCell != null) CustomDrawCell(this, new PivotCustomDrawCellEventArgs(cell, look));
+            look.ApplyTo(e.CellStyle);
         }
 
         public void BeginInit() { initializing++; }
@@ -216,5 +272,19 @@ namespace DevExpress.XtraPivotGrid
             if (initializing > 0) initializing--;
             if (dataSource != null) RefreshData();
         }
+
+        public PivotGridOptionsPrint OptionsPrint { get; } = new PivotGridOptionsPrint();
+        public PivotGridOptionsChartDataSource OptionsChartDataSource { get; } = new PivotGridOptionsChartDataSource();
+        public PivotGridOptionsCustomization OptionsCustomization { get; } = new PivotGridOptionsCustomization();
+        public PivotGridOptionsSelection OptionsSelection { get; } = new PivotGridOptionsSelection();
+
+        /// <summary>Previews the shown cross-tab as printed text.</summary>
+        public void ShowPrintPreview()
+        {
+            List<string> headers; List<object[]> rows;
+            Shown(out headers, out rows);
+            XtraPrinting.TablePrinter.Preview(Text, headers, rows);
+        }
+
     }
 }

@@ -14,5 +14,12 @@ namespace DevExpress.XtraEditors.Repository
 
         public DateTime MinValue { get { return minValue; } set { minValue = value; Refresh(); } }
         public DateTime MaxValue { get { return maxValue; } set { maxValue = value; Refresh(); } }
+        public RepositoryItemTimeEdit VistaTimeProperties { get; } = new RepositoryItemTimeEdit();
+
+        public DevExpress.XtraEditors.VistaCalendarViewStyle VistaCalendarViewStyle { get; set; }
+        public object NullDate { get; set; }
+        public DevExpress.Utils.DefaultBoolean AllowNullInput { get; set; }
+        public DevExpress.Utils.DefaultBoolean AllowDropDownWhenReadOnly { get; set; }
+
     }
 }

@@ -13,5 +13,11 @@ namespace DevExpress.XtraGrid.Columns
         public bool AllowSort { get; set; } = true;
         public bool FixedWidth { get; set; }
         public bool AllowShowHide { get; set; } = true;
+        public bool ShowCaption { get; set; } = true;
+
+        public bool AllowMerge { get; set; } = true;
+        public bool AllowIncrementalSearch { get; set; } = true;
+        public bool AllowGroup { get; set; } = true;
+
     }
 }

@@ -28,6 +28,8 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public GridColumnCollection Columns { get { return columns; } }
 
+        public override object DataSource { get { return source.List; } }
+
         /// <summary>The shown rows, in display order.</summary>
         internal BindingSource Source { get { return source; } }
 
@@ -62,6 +64,7 @@ namespace DevExpress.XtraGrid.Views.Base
             }
             finally { binding = false; }
             BuildColumns();
+            grid.ShowParts();
         }
 
         /// <summary>Whether a grid with no columns makes them from the data's fields.</summary>
@@ -247,6 +250,8 @@ namespace DevExpress.XtraGrid.Views.Base
                 object row = look.GetDataSourceRowByKeyValue(value);
                 text = row == null ? "" : look.DisplayOf(row);
             }
+            else if (column.ColumnEdit != null && string.IsNullOrEmpty(column.DisplayFormat.FormatString) && !string.IsNullOrEmpty(column.ColumnEdit.DisplayFormat.FormatString))
+                text = column.ColumnEdit.DisplayFormat.GetDisplayText(value);
             else text = column.DisplayFormat.GetDisplayText(value);
             var e = new CustomColumnDisplayTextEventArgs(GetDataSourceRowIndex(rowHandle), column, value, text);
             CustomColumnDisplayText?.Invoke(this, e);
@@ -380,7 +385,7 @@ namespace DevExpress.XtraGrid.Views.Base
             int prev = lastFocused;
             lastFocused = now;
             FocusedRowChanged?.Invoke(this, new FocusedRowChangedEventArgs(prev, now));
-            FocusedRowObjectChanged?.Invoke(this, EventArgs.Empty);
+            FocusedRowObjectChanged?.Invoke(this, new FocusedRowObjectChangedEventArgs(now, GetRow(now)));
         }
 
         public int[] GetSelectedRows()
@@ -474,6 +479,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             source.ResetBindings(false);
             if (Table != null) Table.Invalidate();
+            if (GridControl != null) GridControl.ShowParts();
         }
 
         public void RefreshRow(int rowHandle)
@@ -499,6 +505,22 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public void ClearColumnsFilter() { ActiveFilterString = ""; }
 
+        /// <summary>Hides the rows that CustomRowFilter handlers reject.</summary>
+        internal void ApplyRowFilter()
+        {
+            var t = Table;
+            if (t == null || CustomRowFilter == null) return;
+            var cm = t.BindingContext[t.DataSource] as CurrencyManager;
+            if (cm != null) cm.SuspendBinding();
+            for (int i = 0; i < t.RowCount && i < source.Count; i++)
+            {
+                var e = new RowFilterEventArgs(GetDataSourceRowIndex(i), true);
+                CustomRowFilter(this, e);
+                if (e.Handled && t.Rows[i].Visible != e.Visible) t.Rows[i].Visible = e.Visible;
+            }
+            if (cm != null) cm.ResumeBinding();
+        }
+
         public event Data.SelectionChangedEventHandler SelectionChanged;
 
         List<int> lastSelection = new List<int>();
@@ -518,7 +540,14 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public event FocusedRowChangedEventHandler FocusedRowChanged;
         public event EventHandler Layout;
-        public event EventHandler FocusedRowObjectChanged;
+        public event FocusedRowObjectChangedEventHandler FocusedRowObjectChanged;
+        public event RowFilterEventHandler CustomRowFilter;
+        public event PrintInitializeEventHandler PrintInitialize;
+        public event BeforePrintRowEventHandler BeforePrintRow;
+        public event DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventHandler ValidatingEditor;
+        public event DevExpress.Data.CustomSummaryEventHandler CustomSummaryCalculate;
+
+        internal void RaiseValidatingEditor(DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventArgs e) { ValidatingEditor?.Invoke(this, e); }
         public event CellValueChangedEventHandler CellValueChanged;
         public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;
         public event CustomColumnDataEventHandler CustomUnboundColumnData;

@@ -3,6 +3,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
+using DevExpress.XtraGrid.Views.Base;
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Base;
@@ -21,7 +22,9 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         public GridView()
         {
-            optionsView.Changed = optionsBehavior.Changed = optionsSelection.Changed = appearance.Changed = () => { if (Table != null) ConfigureTable(Table); };
+            optionsView.Changed = optionsBehavior.Changed = optionsSelection.Changed = appearance.Changed = OptionsCustomization.Changed = () => { if (Table != null) ConfigureTable(Table); };
+            OptionsFind.Changed = () => { if (GridControl != null && OptionsFind.AlwaysVisible) GridControl.FindPanelVisible = true; };
+            SortInfo.Changed = ApplySort;
         }
 
         public GridView(GridControl ownerGrid) : this() { GridControl = ownerGrid; }
@@ -44,7 +47,11 @@ namespace DevExpress.XtraGrid.Views.Grid
             t.AllowUserToAddRows = false;
             t.AllowUserToDeleteRows = false;
             t.MultiSelect = optionsSelection.MultiSelect;
-            t.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
+            t.SelectionMode = optionsSelection.MultiSelectMode == GridMultiSelectMode.CellSelect ? DataGridViewSelectionMode.CellSelect : DataGridViewSelectionMode.FullRowSelect;
+            t.AllowUserToResizeColumns = OptionsCustomization.AllowColumnResizing;
+            t.AllowUserToOrderColumns = OptionsCustomization.AllowColumnMoving;
+            if (!OptionsCustomization.AllowSort) foreach (DataGridViewColumn c in t.Columns) c.SortMode = DataGridViewColumnSortMode.NotSortable;
+            if (GridControl != null) GridControl.ShowParts();
             t.RowHeadersVisible = optionsView.ShowIndicator;
             t.ColumnHeadersVisible = optionsView.ShowColumnHeaders;
             t.AutoSizeColumnsMode = optionsView.ColumnAutoWidth ? DataGridViewAutoSizeColumnsMode.Fill : DataGridViewAutoSizeColumnsMode.None;
@@ -81,12 +88,24 @@ namespace DevExpress.XtraGrid.Views.Grid
                 e.Value = DisplayTextOf(e.RowIndex, column, value);
                 e.FormattingApplied = true;
             }
-            if (RowStyle == null && RowCellStyle == null) return;
             var look = new AppearanceObject();
+            foreach (var rule in FormatRules)
+            {
+                if (!rule.Enabled || rule.Rule == null) continue;
+                var tested = rule.Column ?? column;
+                bool here = rule.ApplyToRow || (rule.ColumnApplyTo ?? tested) == column;
+                if (here && rule.Rule.Matches(GetRowCellValue(e.RowIndex, tested), GetRow(e.RowIndex))) look.Assign(rule.Rule.Look);
+            }
             if (RowStyle != null) RowStyle(this, new RowStyleEventArgs(e.RowIndex, look));
             if (RowCellStyle != null) RowCellStyle(this, new RowCellStyleEventArgs(e.RowIndex, column, value, look));
+            if (CustomDrawCell != null)
+            {
+                var draw = new RowCellCustomDrawEventArgs(e.RowIndex, column, value, e.Value as string, look);
+                CustomDrawCell(this, draw);
+                if (!(t.Columns[e.ColumnIndex] is DataGridViewCheckBoxColumn) && !(t.Columns[e.ColumnIndex] is DataGridViewImageColumn)) e.Value = draw.DisplayText;
+            }
             look.ApplyTo(e.CellStyle);
-            if (!look.BackColor.IsEmpty) e.CellStyle.SelectionBackColor = ControlPaint.Dark(look.BackColor, 0.1f);
+            if (!look.BackColor.IsEmpty && look.BackColor.A == 255) e.CellStyle.SelectionBackColor = ControlPaint.Dark(look.BackColor, 0.1f);
         }
 
         internal void BestFitColumn(GridColumn column)
@@ -134,6 +153,158 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void ExportToXls(string filePath, XtraPrinting.XlsExportOptions options) { Export.TableWriter.Write(this, filePath, "xls"); }
 
         public event RowStyleEventHandler RowStyle;
+        public event RowCellCustomDrawEventHandler CustomDrawCell;
+        public event RowClickEventHandler RowClick;
+        public event CustomMasterRowEventHandler MasterRowExpanded;
+
+        internal void RaiseRowClick(MouseEventArgs e, int rowHandle) { RowClick?.Invoke(this, new RowClickEventArgs(e, rowHandle)); }
         public event RowCellStyleEventHandler RowCellStyle;
+
+        public GridOptionsCustomization OptionsCustomization { get; } = new GridOptionsCustomization();
+        public Base.ColumnViewOptionsFind OptionsFind { get; } = new Base.ColumnViewOptionsFind();
+        public GridOptionsEditForm OptionsEditForm { get; } = new GridOptionsEditForm();
+        public GridOptionsNavigation OptionsNavigation { get; } = new GridOptionsNavigation();
+        public GridViewPrintAppearances AppearancePrint { get; } = new GridViewPrintAppearances();
+        public GridFormatRuleCollection FormatRules { get; } = new GridFormatRuleCollection();
+        public DevExpress.XtraGrid.Columns.GridColumnSortInfoCollection SortInfo { get; } = new DevExpress.XtraGrid.Columns.GridColumnSortInfoCollection();
+
+        string viewCaption = "";
+        public string ViewCaption { get { return viewCaption; } set { viewCaption = value ?? ""; if (GridControl != null) GridControl.ShowParts(); } }
+        public string PreviewFieldName { get; set; }
+        public string NewItemRowText { get; set; }
+        public Rectangle CustomizationFormBounds { get; set; }
+
+        /// <summary>Rows are not grouped in the stand-in, so there are no groups to expand or count.</summary>
+        public int GroupCount { get { return 0; } }
+        public void ExpandAllGroups() { }
+        public void CollapseAllGroups() { }
+
+        public bool IsFindPanelVisible { get { return GridControl != null && GridControl.FindPanelVisible; } }
+
+        public void ShowFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = true; }
+
+        public void HideFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = false; }
+
+        /// <summary>Sorts the shown rows by SortInfo (a DataView sort expression for tables).</summary>
+        void ApplySort()
+        {
+            var parts = new List<string>();
+            foreach (var s in SortInfo)
+                if (s.Column != null && !string.IsNullOrEmpty(s.Column.FieldName) && s.SortOrder != DevExpress.Data.ColumnSortOrder.None)
+                    parts.Add("[" + s.Column.FieldName + "]" + (s.SortOrder == DevExpress.Data.ColumnSortOrder.Descending ? " DESC" : ""));
+            try { Source.Sort = parts.Count == 0 ? null : string.Join(", ", parts); }
+            catch (Exception ex) when (ex is ArgumentException || ex is NotSupportedException || ex is IndexOutOfRangeException) { }
+        }
+
+
+        /// <summary>The rows now on screen.</summary>
+        public ViewInfo.GridViewInfo GetViewInfo()
+        {
+            var info = new ViewInfo.GridViewInfo();
+            var t = Table;
+            if (t == null) return info;
+            for (int i = 0; i < t.RowCount; i++)
+                if (t.Rows[i].Displayed) info.RowsInfo.Add(new ViewInfo.GridRowInfo(i, t.GetRowDisplayRectangle(i, false)));
+            return info;
+        }
+
+
+        public GridOptionsFilter OptionsFilter { get; } = new GridOptionsFilter();
+        public GridOptionsDetail OptionsDetail { get; } = new GridOptionsDetail();
+        public string PaintStyleName { get; set; }
+        public string GroupPanelText { get; set; }
+        public DrawFocusRectStyle FocusRectStyle { get; set; }
+        public Base.ScrollVisibility HorzScrollVisibility { get; set; }
+        public Base.ShowButtonModeEnum ShowButtonMode { get; set; }
+
+        Base.ViewFilter activeFilter;
+        public Base.ViewFilter ActiveFilter { get { return activeFilter ?? (activeFilter = new Base.ViewFilter(this)); } }
+
+        bool activeFilterEnabled = true;
+        string disabledFilter;
+
+        /// <summary>Turns ActiveFilterString off and on again.</summary>
+        public bool ActiveFilterEnabled
+        {
+            get { return activeFilterEnabled; }
+            set
+            {
+                if (activeFilterEnabled == value) return;
+                activeFilterEnabled = value;
+                if (!value) { disabledFilter = ActiveFilterString; ActiveFilterString = ""; }
+                else if (disabledFilter != null) { ActiveFilterString = disabledFilter; disabledFilter = null; }
+            }
+        }
+
+        public bool IsFilterRow(int rowHandle) { return false; }
+        public int GetChildRowHandle(int rowHandle, int childIndex) { return GridControl.InvalidRowHandle; }
+        public BaseView GetDetailView(int rowHandle, int relationIndex) { return null; }
+
+
+        /// <summary>The value in the cell being edited.</summary>
+        public object EditingValue
+        {
+            get { var t = Table; return t != null && t.IsCurrentCellInEditMode ? t.CurrentCell.EditedFormattedValue : null; }
+            set { var t = Table; if (t != null && t.CurrentCell != null) t.CurrentCell.Value = value; }
+        }
+
+        public void ShowPrintPreview() { if (GridControl != null) GridControl.ShowPrintPreview(); }
+
+        public void ShowLoadingPanel() { if (GridControl != null) GridControl.Cursor = Cursors.WaitCursor; }
+        public void HideLoadingPanel() { if (GridControl != null) GridControl.Cursor = Cursors.Default; }
+
+        /// <summary>Copies the selected rows' shown texts as tab-separated lines.</summary>
+        public void CopyToClipboard()
+        {
+            var lines = new List<string>();
+            var shown = new List<GridColumn>();
+            foreach (var c in Columns) if (c.Visible) shown.Add(c);
+            shown.Sort((a, b) => a.VisibleIndex.CompareTo(b.VisibleIndex));
+            if (OptionsBehavior.CopyToClipboardWithColumnHeaders) lines.Add(string.Join("\t", shown.ConvertAll(c => c.Caption)));
+            foreach (int r in GetSelectedRows()) lines.Add(string.Join("\t", shown.ConvertAll(c => GetRowCellDisplayText(r, c))));
+            if (lines.Count > 0) Clipboard.SetText(string.Join(Environment.NewLine, lines));
+        }
+
+        /// <summary>Saves the columns' field, caption, place, visibility and width.</summary>
+        public void SaveLayoutToXml(string path)
+        {
+            var doc = new System.Xml.Linq.XElement("GridLayout");
+            foreach (var c in Columns)
+                doc.Add(new System.Xml.Linq.XElement("Column", new System.Xml.Linq.XAttribute("Name", c.Name ?? ""), new System.Xml.Linq.XAttribute("FieldName", c.FieldName),
+                    new System.Xml.Linq.XAttribute("VisibleIndex", c.VisibleIndex), new System.Xml.Linq.XAttribute("Width", c.Width)));
+            doc.Save(path);
+        }
+
+        public void RestoreLayoutFromXml(string path)
+        {
+            using (var s = System.IO.File.OpenRead(path)) RestoreLayoutFromStream(s);
+        }
+
+        public void RestoreLayoutFromStream(System.IO.Stream stream)
+        {
+            var doc = System.Xml.Linq.XElement.Load(stream);
+            BeginUpdate();
+            foreach (var e in doc.Elements("Column"))
+            {
+                var c = Columns.ColumnByName((string)e.Attribute("Name")) ?? Columns.ColumnByFieldName((string)e.Attribute("FieldName"));
+                if (c == null) continue;
+                c.VisibleIndex = (int)e.Attribute("VisibleIndex");
+                c.Width = (int)e.Attribute("Width");
+            }
+            EndUpdate();
+        }
+
+
+        /// <summary>The row, cell or header at a point of the grid control.</summary>
+        public ViewInfo.GridHitInfo CalcHitInfo(Point point)
+        {
+            var t = Table;
+            if (t == null) return new ViewInfo.GridHitInfo(GridControl.InvalidRowHandle, null, false, false);
+            var hit = t.HitTest(point.X, point.Y);
+            GridColumn column = hit.ColumnIndex >= 0 ? t.Columns[hit.ColumnIndex].Tag as GridColumn : null;
+            bool inRow = hit.Type == DataGridViewHitTestType.Cell || hit.Type == DataGridViewHitTestType.RowHeader;
+            return new ViewInfo.GridHitInfo(inRow ? hit.RowIndex : GridControl.InvalidRowHandle, column, inRow, hit.Type == DataGridViewHitTestType.ColumnHeader);
+        }
+
     }
 }

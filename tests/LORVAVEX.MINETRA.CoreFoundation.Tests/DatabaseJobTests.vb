@@ -1,0 +1,90 @@
+Imports LORVAVEX.EVRERA
+Imports LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks
+
+''' <summary>Jobs that keep their data in the project's databases, run against the SQL Server stand-in.</summary>
+Public Class DatabaseJobTests
+    Implements IClassFixture(Of SqlServerStandIn)
+
+    Public Sub New(ByVal Sql As SqlServerStandIn)
+        [GLOBAL].CONFIG = Sql.Config()
+        [GLOBAL].gUsuario = New LORVAVEX.EVRERA.Classes.CLS_USUARIO With {.ID = 1}
+    End Sub
+
+    ''' <summary>An entry written to the audit log is found there.</summary>
+    <Fact>
+    Public Sub AuditLogKeepsTheEntry()
+        Dim Log As New CLS_Bitacora
+        Dim Since As Date = Now.AddMinutes(-1)
+        Log.PushBitacora(1, CLS_BitacoraInfo.eType.Error, "Fallo de prueba")
+
+        Assert.True(Log.ExisteEnBitacora(Since, Now.AddMinutes(1), CLS_BitacoraInfo.eType.Error))
+    End Sub
+
+    ''' <summary>A satellite installer that names its menu entries installs each one once.</summary>
+    <Fact>
+    Public Sub MenuEntryByCodeIsCreatedOnce()
+        Dim Menu As New CLS_MENU
+        Dim First As Integer = Menu.CreateMenuItem("SPRF000000", 0, "Descargas SAT", "", "SATProcess")
+        Dim Again As Integer = Menu.CreateMenuItem("SPRF000000", 0, "Descargas SAT", "", "SATProcess")
+
+        Assert.True(First > 0)
+        Assert.Equal(First, Again)
+    End Sub
+
+    ''' <summary>
+    ''' A satellite expired weeks ago with no serial is stopped once it has been warned three
+    ''' times (the warnings are counted in the audit log).
+    ''' </summary>
+    <Fact>
+    Public Sub ExpiredSatelliteIsStoppedAfterThreeWarnings()
+        Dim Satellites As New CLS_SatelliteBAL
+        Satellites.RegisterSatellite("ANSJ", "1.0.0.0")
+        Satellites.UpdateSatellite("ANSJ", Now.AddDays(-30), Now.AddDays(-30), False)
+        Dim Log As New CLS_Bitacora
+        For i As Integer = 1 To 3
+            Log.PushBitacora(1, CLS_BitacoraInfo.eType.System, "ANSJ: Aviso expiración de su licencia.")
+        Next
+
+        Assert.False(Satellites.VerifyProductExpiration("ANSJ"))
+    End Sub
+
+    ''' <summary>A risk saved in the risk centre is listed under its level.</summary>
+    <Fact>
+    Public Sub RiskIsListedUnderItsLevel()
+        Dim Risks As New CLS_Risks_BAL
+        Risks.SaveRiskAndPermitsWithOutTransaction(New CLS_Risks_Info With {.Key = "R-001", .Name = "Facturas sin timbrar", .Description = "",
+                                                                             .RiskLevel = CLS_Risks_Info.eRiskLevel.HIGH, .ModuleName = "Facturak", .Url = ""})
+
+        Dim High As DataTable = Risks.GetAllRisksByLevel(CLS_Risks_Info.eRiskLevel.HIGH)
+        Assert.Equal(1, High.Rows.Count)
+        Assert.True(Risks.RiskExists("R-001"))
+    End Sub
+
+    ''' <summary>A document and its line added to a book's tables are numbered and stored together.</summary>
+    <Fact>
+    Public Sub BookDatasetStoresANewDocumentWithItsLine()
+        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(
+            "CREATE TABLE [UsoCFDI] ([Num_Doc] INT NOT NULL PRIMARY KEY, [Doc_Cve_Doc] INT NULL, [Dato_Id] INT NULL, [Bok_Cve_Bol] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, [Clave] NVARCHAR(10) NULL)", [GLOBAL].CONFIG.SystemConnectionString)
+        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(
+            "CREATE TABLE [UsoCFDI_DET] ([Num_Doc] INT NOT NULL, [Num_Lin] INT NOT NULL, [Doc_Cve_Doc] INT NULL, [Bok_Cve_Bol] INT NULL, [Regimen] NVARCHAR(10) NULL)", [GLOBAL].CONFIG.SystemConnectionString)
+        Dim Book As New eBook.EntityObjects.CLS_BookInfo With {.Name = "UsoCFDI", .HeaderTableName = "UsoCFDI", .DetailTableName = "UsoCFDI_DET"}
+        Book.Id = New eBOOK.DataLayer.CLS_Conf_Bloq().Insert(Book)
+
+        Dim Data As New eBook.BusinessLayer.CLS_BookDataset(Book.Id, "Num_Doc > 0", "", True)
+        Dim Header As DataRow = Data.HeaderTable.NewRow()
+        Header("Clave") = "G01" : Header("row_guid") = 1
+        Data.HeaderTable.Rows.Add(Header)
+        Dim Line As DataRow = Data.DetailsTable.NewRow()
+        Line("Regimen") = "601" : Line("parent_row_guid") = 1
+        Data.DetailsTable.Rows.Add(Line)
+        Data.Update()
+
+        Dim Read As New eBook.BusinessLayer.CLS_BookDataset("UsoCFDI", "Clave = 'G01'")
+        Assert.Equal(1, Read.HeaderTable.Rows.Count)
+        Assert.Equal("601", Read.DetailsTable.Rows.Cast(Of DataRow)().Single()("Regimen"))
+    End Sub
+End Class
