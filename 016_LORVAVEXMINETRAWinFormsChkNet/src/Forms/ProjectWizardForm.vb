@@ -6,7 +6,8 @@ Namespace Forms
     ''' <summary>
     ''' Project wizard: lists the projects of this computer (Projects.sys), tests the connection to
     ''' a project's three databases, and on acceptance brings the databases up to date and saves
-    ''' the project's configuration for the programs to read.
+    ''' the project's configuration in the file the program reads (GLOBAL.CONFIG's, else
+    ''' Lorvavex.config in the program folder).
     ''' </summary>
     Public Class ProjectWizardForm
         Inherits DevExpress.XtraEditors.XtraForm
@@ -129,9 +130,12 @@ Namespace Forms
                 m_ProgressTable = verification.ProgressTable
                 verification.VerifyProjectDatabases(project)
 
+                ' The program that opened the wizard has put the configuration it reads in
+                ' GLOBAL.CONFIG: the project's goes to that same file.
+                Dim current As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = LORVAVEX.EVRERA.[GLOBAL].CONFIG
                 Dim config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = projectBL.GetConnectionStringsObject(project)
                 config.LoadXMLSchema()
-                config.ConfigFileName = UpdateConfigFileName
+                config.ConfigFileName = If(current IsNot Nothing AndAlso Not String.IsNullOrEmpty(current.ConfigFileName), current.ConfigFileName, UpdateConfigFileName)
                 config.Save()
                 LORVAVEX.EVRERA.[GLOBAL].CONFIG = config
 
