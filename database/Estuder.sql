@@ -19,3 +19,13 @@ CREATE TABLE RELACIONMENUSPERFIL (
     PROFILEID INT NOT NULL
 )
 GO
+
+-- The option types of the menu (CLS_EXEC02, CLS_OptionType): GRP1 is the type's name (EXE, BOOK,
+-- REPORTE...), PATH the folder its programs are in; CLS_EXEC_MENU_OPTIONS runs an option by it.
+CREATE TABLE EXEC02 (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    GRP1 NVARCHAR(50) NULL,
+    PATH NVARCHAR(255) NULL,
+    ICON NVARCHAR(255) NULL
+)
+GO
