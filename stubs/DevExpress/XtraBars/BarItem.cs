@@ -9,6 +9,8 @@ namespace DevExpress.XtraBars
     /// <summary>A command of a bar, menu or ribbon. The ToolStrip items that show it raise ItemClick when clicked.</summary>
     public class BarItem : Component
     {
+        public BarItemAppearances ItemAppearance { get; } = new BarItemAppearances();
+
         string caption = "";
         bool enabled = true;
         BarItemVisibility visibility = BarItemVisibility.Always;
@@ -31,6 +33,7 @@ namespace DevExpress.XtraBars
         public string Hint { get; set; }
         public string Description { get; set; }
         public bool Enabled { get { return enabled; } set { enabled = value; OnChanged(); } }
+        public bool Visible { get { return Shown; } set { Visibility = value ? BarItemVisibility.Always : BarItemVisibility.Never; } }
         public BarItemVisibility Visibility { get { return visibility; } set { visibility = value; OnChanged(); } }
         public BarItemImageOptions ImageOptions { get { return imageOptions; } }
         public Image Glyph { get { return imageOptions.Image; } set { imageOptions.Image = value; } }
@@ -42,6 +45,8 @@ namespace DevExpress.XtraBars
         public BarItemLinkAlignment Alignment { get; set; }
         public BarManager Manager { get; set; }
         public DevExpress.Utils.SuperToolTip SuperTip { get; set; }
+        public BarManagerCategory Category { get; set; }
+        public System.Guid CategoryGuid { get; set; }
 
         public event ItemClickEventHandler ItemClick;
 
@@ -64,5 +69,22 @@ namespace DevExpress.XtraBars
         internal RibbonControl Ribbon { get; set; }
 
         internal bool Shown { get { return visibility == BarItemVisibility.Always || visibility == BarItemVisibility.OnlyInRuntime; } }
+
+        public bool AllowRightClickInMenu { get; set; } = true;
+
+        /// <summary>The links that show this item in the owner's groups, bars and menus.</summary>
+        public System.Collections.Generic.List<BarItemLink> Links
+        {
+            get
+            {
+                var list = new System.Collections.Generic.List<BarItemLink>();
+                if (Ribbon != null)
+                    foreach (var page in Ribbon.Pages) foreach (var g in page.Groups) foreach (BarItemLink l in g.ItemLinks) if (l.Item == this) list.Add(l);
+                if (Manager != null)
+                    foreach (var bar in Manager.Bars) foreach (BarItemLink l in bar.ItemLinks) if (l.Item == this) list.Add(l);
+                return list;
+            }
+        }
+
     }
 }

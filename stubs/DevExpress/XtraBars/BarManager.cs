@@ -9,6 +9,8 @@ namespace DevExpress.XtraBars
     /// StatusStrip for the status bar) in the dock control on its side, and raises ItemClick for clicked items.</summary>
     public class BarManager : Component, ISupportInitialize
     {
+        public XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new XtraEditors.Repository.RepositoryItemCollection();
+
         readonly BarItems items;
         readonly Bars bars;
         readonly BarDockControls dockControls = new BarDockControls();
@@ -28,6 +30,7 @@ namespace DevExpress.XtraBars
         public object Images { get; set; }
         public object LargeImages { get; set; }
         public bool AllowCustomization { get; set; } = true;
+        public BarManagerCategoryCollection Categories { get; } = new BarManagerCategoryCollection();
         public bool AllowQuickCustomization { get; set; } = true;
 
         public event ItemClickEventHandler ItemClick;
@@ -74,5 +77,9 @@ namespace DevExpress.XtraBars
             if (initializing > 0) initializing--;
             Build();
         }
+        public bool TransparentEditorsMode { get; set; }
+        public bool UseAltKeyForMenu { get; set; } = true;
+        public bool UseF10KeyForMenu { get; set; } = true;
+
     }
 }

@@ -5,8 +5,12 @@ using DevExpress.Utils;
 namespace DevExpress.XtraEditors
 {
     /// <summary>A WinForms GroupBox: a frame with a caption around its controls.</summary>
-    public class GroupControl : GroupBox
+    public class GroupControl : GroupBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { SuspendLayout(); }
+
+        public void EndInit() { ResumeLayout(true); }
+
         readonly AppearanceObject appearance = new AppearanceObject();
         readonly AppearanceObject appearanceCaption = new AppearanceObject();
 
@@ -19,5 +23,10 @@ namespace DevExpress.XtraEditors
         public AppearanceObject Appearance { get { return appearance; } }
         public AppearanceObject AppearanceCaption { get { return appearanceCaption; } }
         public Controls.BorderStyles BorderStyle { get; set; }
+        public ToolTipController ToolTipController { get; set; }
+
+        public GroupStyle GroupStyle { get; set; }
+        public GroupCaptionImageOptions CaptionImageOptions { get; } = new GroupCaptionImageOptions();
+
     }
 }

@@ -25,6 +25,8 @@ namespace DevExpress.XtraLayout
 
         public ContentAlignment ControlAlignment { get; set; }
 
+        public DevExpress.Utils.VertAlignment ContentVertAlignment { get; set; }
+
         internal override void Arrange(LayoutControl owner, Rectangle bounds, bool visible)
         {
             bool showText = visible && TextVisible && !string.IsNullOrEmpty(Text);
@@ -68,5 +70,18 @@ namespace DevExpress.XtraLayout
             public static int Min(int a, int b) { return a < b ? a : b; }
             public static int Max(int a, int b) { return a > b ? a : b; }
         }
+
+        public bool Enabled
+        {
+            get { return control == null || control.Enabled; }
+            set { if (control != null) control.Enabled = value; }
+        }
+
+
+
+        public bool TrimClientAreaToControl { get; set; } = true;
+        public bool FillControlToClientArea { get; set; } = true;
+        public LayoutItemImageOptions ImageOptions { get; } = new LayoutItemImageOptions();
+
     }
 }

@@ -12,5 +12,12 @@ namespace DevExpress.XtraGrid.Columns
         public bool AllowMove { get; set; } = true;
         public bool AllowSort { get; set; } = true;
         public bool FixedWidth { get; set; }
+        public bool AllowShowHide { get; set; } = true;
+        public bool ShowCaption { get; set; } = true;
+
+        public bool AllowMerge { get; set; } = true;
+        public bool AllowIncrementalSearch { get; set; } = true;
+        public bool AllowGroup { get; set; } = true;
+
     }
 }
