@@ -89,6 +89,13 @@ Public Class MinetraMainMenuRibbonMDIForm
         GetCenterPanelImage()
     End Sub
 
+    ''' <summary>
+    ''' Shows the alerts notice in the status bar again, once the alerts panel is done.
+    ''' </summary>
+    Public Sub ActivateButtons()
+        AlertBarStaticItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
+    End Sub
+
     Private Sub AlertBarStaticItem_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles AlertBarStaticItem.ItemClick
         If AlertControl IsNot Nothing Then AlertControl.BringToFront()
         RaiseEvent ActivateControl()

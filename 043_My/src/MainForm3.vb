@@ -13,6 +13,10 @@ Public NotInheritable Class MainForm3
         MyBase.Dispose()
     End Sub
 
+    Public Function GetMessageLabel() As Label
+        Return lbmensaje
+    End Function
+
     Private Sub frmaviso_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
     End Sub
 End Class

@@ -56,7 +56,7 @@ Public NotInheritable Class MainMenuForm
             ExitFromTrainingProject()
 
             If Not Me.IsLoginSkipped() Then
-                Dim logonForm = New CLS_User()
+                Dim logonForm = New LORVAVEX.MINETRA.WinForms.ABCP.Classes.CLS_User()
                 If logonForm.Login(gUsuario, Me, False, Nothing, String.Empty) Then
                     e.Cancel = True
                     Me.RecognizeUser()
@@ -1052,7 +1052,7 @@ Public NotInheritable Class MainMenuForm
                     MessageBox.Show("Cambio de proyecto realizado satisfactoriamente", ResourceStrings.GetString(589871875), MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
                     MessageBox.Show(String.Format("El usuario {0} no fue encontrado en el proyecto." & vbNewLine & "Se ejecutará el proceso de login en este proyecto.", gUsuario.Login))
-                    Dim logonForm = New CLS_User()
+                    Dim logonForm = New LORVAVEX.MINETRA.WinForms.ABCP.Classes.CLS_User()
                     If logonForm.Login(gUsuario, Me, True, cfg, cfg.ProjectName) Then
                         Me.RecognizeUser()
                         Me.InitData()

@@ -110,7 +110,7 @@ Public Class MenuItem2
                                         & IIf(tbolVisible, "1", "0") & "," _
                                         & IIf(tbolEnabled, "1", "0") & "," _
                                         & tintIdMenuPadre.ToString & "," _
-                                        & tintPosition.ToString & ")" & "; select cast(scope_identity() as int)", EstuderConnectionString)
+                                        & tintPosition.ToString & ")" & "; select cast(scope_identity() as int)", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
 
         Catch ex As Exception
             MessageBox.Show("Error: " & ex.Message)
@@ -128,7 +128,7 @@ Public Class MenuItem2
                                         & IIf(tbolVisible, "1", "0") & "," & "[ENABLED]=" _
                                         & IIf(tbolEnabled, "1", "0") & "," & "[FATHERMENUID]=" _
                                         & tintIdMenuPadre.ToString & "," & "[POSITION]=" _
-                                        & tintPosition.ToString & " WHERE ID=" & _itemId & "", EstuderConnectionString)
+                                        & tintPosition.ToString & " WHERE ID=" & _itemId & "", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
 
         Catch ex As Exception
             MessageBox.Show("Error: " & ex.Message)
@@ -155,7 +155,7 @@ Public Class MenuItem2
         LoadChildMenus = Nothing
         Try
 
-            LoadChildMenus = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE fathermenuid = " & IDMENUPADRE.ToString & " ORDER BY position ", EstuderConnectionString)
+            LoadChildMenus = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE fathermenuid = " & IDMENUPADRE.ToString & " ORDER BY position ", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
 
         Catch ex As Exception
             MessageBox.Show("Error: " & ex.Message)
@@ -165,7 +165,7 @@ Public Class MenuItem2
     Overloads Shared Function GetMenuRowByCode(ByVal IDUSUARIO As String) As DataRow
         GetMenuRowByCode = Nothing
         Try
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE [MENUID] = '" & Replace(IDUSUARIO.ToString, "'", "''") & "'", EstuderConnectionString)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE [MENUID] = '" & Replace(IDUSUARIO.ToString, "'", "''") & "'", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
             If dt IsNot Nothing Then
                 If dt.Rows.Count > 0 Then
                     GetMenuRowByCode = dt.Rows(0)
@@ -184,7 +184,7 @@ Public Class MenuItem2
         LoadAllMenus = Nothing
         Try
 
-            LoadAllMenus = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS]", EstuderConnectionString)
+            LoadAllMenus = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS]", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
 
         Catch ex As Exception
             MessageBox.Show("Error: " & ex.Message)
@@ -195,7 +195,7 @@ Public Class MenuItem2
         GetMenuNameById = String.Empty
         Try
 
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE [MENUID] = " & id & "", EstuderConnectionString)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE [MENUID] = " & id & "", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
             If dt IsNot Nothing Then
                 If dt.Rows.Count > 0 Then
                     GetMenuNameById = dt.Rows(0).Item("TITTLE").ToString.Trim
@@ -222,7 +222,7 @@ Public Class MenuItem2
 
             selectStr &= " and RELACIONMENUSPERFIL.PROFILEID =" & IDPERFIL.ToString & " order by fathermenuid,[POSITION],[MENUID]  "
 
-            LoadMenuTree = SqlHelper.ExecuteDatatable(selectStr, EstuderConnectionString)
+            LoadMenuTree = SqlHelper.ExecuteDatatable(selectStr, LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
 
 
         Catch ex As Exception
@@ -232,7 +232,7 @@ Public Class MenuItem2
 
     Shared Function GetMenuCountByParent(ByVal IDModule As Integer) As Integer
         Try
-            Dim dtAux As DataTable = SqlHelper.ExecuteDatatable("SELECT * From MENUS Where IDModulo = " & IDModule.ToString, EstuderConnectionString)
+            Dim dtAux As DataTable = SqlHelper.ExecuteDatatable("SELECT * From MENUS Where IDModulo = " & IDModule.ToString, LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
             If dtAux.Rows.Count > 0 Then
                 GetMenuCountByParent = CType(dtAux.Rows(0)("codigo"), Integer)
             Else
@@ -249,7 +249,7 @@ Public Class MenuItem2
         Try
             Dim selectStr As String = "SELECT * FROM [MENUS] order by fathermenuid,[POSITION],[MENUID]"
 
-            LoadMenuList = SqlHelper.ExecuteDatatable(selectStr, EstuderConnectionString)
+            LoadMenuList = SqlHelper.ExecuteDatatable(selectStr, LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
 
         Catch ex As Exception
             MessageBox.Show("Error: " & ex.Message)
@@ -259,7 +259,7 @@ Public Class MenuItem2
     Overloads Shared Function FindMenuByName(ByVal IDMENU As String) As DataRow
         FindMenuByName = Nothing
         Try
-            Dim DT As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE ID = " & IDMENU & "", EstuderConnectionString)
+            Dim DT As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM [MENUS] WHERE ID = " & IDMENU & "", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString)
             If DT IsNot Nothing Then
                 If DT.Rows.Count > 0 Then
                     FindMenuByName = DT.Rows(0)

@@ -31,6 +31,8 @@ namespace DevExpress.Utils
             }
         }
 
+        public void AddImage(Image image) { images.Add(image); }
+
         public void InsertImage(Image image, string name, Type resourceType, int index)
         {
             images.Insert(index, image, name);

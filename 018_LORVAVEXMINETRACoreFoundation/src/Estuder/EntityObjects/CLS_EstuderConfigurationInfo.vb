@@ -113,5 +113,8 @@ Public Class CLS_EstuderConfigurationInfo
     Public Property IsTraining() As Boolean
     Public Property LastProductionProjectId() As Integer
     Public Property UserName As String
+    ''' <summary>Culture name (e.g. es-MX) and skin that the program applies through GLOBAL.Customization.</summary>
+    Public Property CultureFormat As String
+    Public Property Theme As String
 End Class
 End Namespace

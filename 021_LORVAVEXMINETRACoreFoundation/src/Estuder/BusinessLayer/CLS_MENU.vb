@@ -33,6 +33,10 @@ Public Class CLS_MENU
     Public Function GetMenu() As DataTable
         Return er.GetSimpleMenuTable()
     End Function
+    ''' <summary>The menu item of a row of the menu table (GetMenu, GetMenuForUser).</summary>
+    Public Function GetMenuInfo(Row As DataRow) As EntityObjects.CLS_MenuInfo
+        Return Common.DataLayer.ToEntity(Of EntityObjects.CLS_MenuInfo)(Row)
+    End Function
 
     Public Function Delete(Id As Integer) As Boolean
         er.Delete(Id)

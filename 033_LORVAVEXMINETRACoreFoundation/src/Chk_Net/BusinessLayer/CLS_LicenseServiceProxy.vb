@@ -116,6 +116,13 @@ Namespace Chk_Net.BusinessLayer
             End Using
         End Function
 
+        ''' <summary>Has the service make a training project for the licence from one of its training projects; returns the new project's Id.</summary>
+        Public Function CreateTrainingProject(ByVal TrainingProjectId As Integer, ByVal SerialKey As String) As Integer
+            Using Client As Service.Service = NewClient()
+                Return Client.CreateTrainingProject(TrainingProjectId, SerialKey)
+            End Using
+        End Function
+
         Public Function DeleteProject(ByVal ProjectId As Integer) As Boolean
             Using Client As Service.Service = NewClient()
                 Return Client.DeleteProject(ProjectId)

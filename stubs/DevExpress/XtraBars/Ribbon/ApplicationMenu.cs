@@ -8,5 +8,8 @@ namespace DevExpress.XtraBars.Ribbon
     {
         public ApplicationMenu() { }
         public ApplicationMenu(IContainer container) : base(container) { }
+
+        /// <summary>Removes every item link from the menu.</summary>
+        public void ClearLinks() { ItemLinks.Clear(); }
     }
 }
