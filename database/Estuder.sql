@@ -33,13 +33,31 @@ GO
 -- CoreFoundation (CLS_Bitacora, CLS_MENU, CLS_SatelliteBAL): the Estuder audit log, the option menu
 -- (DBNIVMEN00 entries, DBDBFILE01 the program each option runs) and the installed satellites.
 
+-- Bitacora is also where the Estuder program's errors go (Funciones.push_error_ writes Folio...
+-- Terminal to CONN_STRING_SIST, which the program points at this database).
 CREATE TABLE [Bitacora] (
     [Id] INT IDENTITY(1,1) PRIMARY KEY,
     [UserBita] INT NULL,
     [FhaBita] DATETIME NULL,
     [TipoBita] INT NULL,
     [DescBita] NVARCHAR(MAX) NULL,
-    [NetBita] NVARCHAR(MAX) NULL
+    [NetBita] NVARCHAR(MAX) NULL,
+    [Folio] INT NULL,
+    [Hora] NVARCHAR(20) NULL,
+    [Fecha] DATETIME NULL,
+    [Tipo] INT NULL,
+    [Eventos] NVARCHAR(MAX) NULL,
+    [Terminal] NVARCHAR(100) NULL
+)
+GO
+
+-- Who may open each menu item (CLS_MenuPermitions): OwnerType U (user initials), P (position code)
+-- or G (group code), Permition 1 grants and 0 denies.
+CREATE TABLE [PERMISOSMENU] (
+    [OwnerType] NVARCHAR(1) NOT NULL,
+    [OwnerCode] NVARCHAR(50) NULL,
+    [NivMen00Id] INT NOT NULL,
+    [Permition] BIT NOT NULL
 )
 GO
 
@@ -90,3 +108,43 @@ CREATE TABLE [Satelites] (
 )
 GO
 
+
+-- The client configuration (CoreFoundation CLS_CONFIG99, CLS_ClientConfiguration): one general row
+-- (UserName empty) and optionally one per user; the main window reads its culture and theme.
+CREATE TABLE [CONFIG99] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Nombre] NVARCHAR(MAX) NULL,
+    [Direccion] NVARCHAR(MAX) NULL,
+    [RazonSocial] NVARCHAR(MAX) NULL,
+    [NombreImg] NVARCHAR(MAX) NULL,
+    [Image] VARBINARY(MAX) NULL,
+    [SmtpServer] NVARCHAR(MAX) NULL,
+    [SmtpPort] INT NULL,
+    [SmtpLogin] NVARCHAR(MAX) NULL,
+    [SmtpPass] NVARCHAR(MAX) NULL,
+    [SmtpSSL] BIT NULL,
+    [AdministratorEmail] NVARCHAR(MAX) NULL,
+    [RespAvisos] BIT NULL,
+    [BackupNotificationDays] INT NULL,
+    [RespDirect] NVARCHAR(MAX) NULL,
+    [BackupFrecuency] INT NULL,
+    [LogoFileName] NVARCHAR(MAX) NULL,
+    [LogoFileData] VARBINARY(MAX) NULL,
+    [IsProxy] BIT NULL,
+    [ProxyServer] NVARCHAR(MAX) NULL,
+    [ProxyPort] INT NULL,
+    [ProxyDomain] NVARCHAR(MAX) NULL,
+    [ProxyLogin] NVARCHAR(MAX) NULL,
+    [ProxyPass] NVARCHAR(MAX) NULL,
+    [IsTraining] BIT NULL,
+    [LastProductionProjectId] INT NULL,
+    [OptionTypeId] INT NULL,
+    [UserName] NVARCHAR(MAX) NULL,
+    [CultureFormat] NVARCHAR(MAX) NULL,
+    [Theme] NVARCHAR(MAX) NULL
+)
+GO
+
+-- The general row, empty until the client configuration is filled in.
+INSERT INTO [CONFIG99] ([UserName]) VALUES (N'')
+GO

@@ -86,3 +86,16 @@ GO
 INSERT INTO dbTABPASS (INICPW, NOMBREPW, LOGIN, PASET, NIVEL, DIAINI, DIAFIN, DIAS, EMAIL)
 VALUES (N'ADM', N'Administrador', N'admin', N'8yH1Ua3+yXuf6qBuzzAQoDpKgUTnVZZMWGk/f9x/1o8ryNSeJH3iv9IHiTPm/CbX1LBCHIo9HFgRq1FEECumRQ==', 1, 1, 31, N'1111111', N'')
 GO
+
+-- The projects each user (by initials) may open (CoreFoundation ABCP CLS_ProjectPermit); a user with
+-- no rows may open every project.
+CREATE TABLE [PROJECT_PERMISSIONS] (
+    [NUM_DOC] INT IDENTITY(1,1) PRIMARY KEY,
+    [PROJECTKEY] NVARCHAR(MAX) NULL,
+    [INICIALES] NVARCHAR(MAX) NULL,
+    [PERMIT] BIT NULL,
+    [LICENSE] NVARCHAR(MAX) NULL,
+    [NIVEL] INT NULL,
+    [REPLICATED] BIT NULL
+)
+GO

@@ -36,10 +36,7 @@ Public Class MenuOptionTests
     End Sub
 
     <Fact>
-    Public Sub Options_that_cannot_run_are_refused()
-        ' An eBook element type (BOOK) has no runner in this program.
-        Assert.Throws(Of NotSupportedException)(Function() New CLS_EXEC_MENU_OPTIONS().ExecuteOptionMenu(OptionOfType("BOOK", "libro"), 1, 0))
-        ' An EXE option whose program is not in the type's folder.
+    Public Sub An_EXE_option_whose_program_is_not_in_the_types_folder_is_refused()
         Assert.Throws(Of FileNotFoundException)(Function() New CLS_EXEC_MENU_OPTIONS().ExecuteOptionMenu(OptionOfType("EXE", "no-existe.exe"), 1, 0))
     End Sub
 

@@ -61,7 +61,9 @@ Public Class StartupTests
             LORVAVEX.EVRERA.GLOBAL.CONFIG = StandIn.Config()
             Assert.True(DatabaseHelpers.ValidateConnectionStrings())
         End Using
-        ' The stand-in has stopped: the same configuration no longer answers.
+        ' The stand-in has stopped: the same configuration no longer answers (to a new start, which
+        ' holds no pooled connections).
+        Data.SqlClient.SqlConnection.ClearAllPools()
         Assert.False(DatabaseHelpers.ValidateConnectionStrings())
     End Sub
 
