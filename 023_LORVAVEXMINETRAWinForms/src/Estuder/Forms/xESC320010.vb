@@ -1,6 +1,7 @@
+Namespace Estuder.Forms
 ''' <summary>
 ''' Configuration wizard of the client, made by the main window when the client configuration has
-''' no client name. Only its creation is known.
+''' no client name (Estuder's and the eBook's). Only its creation is known.
 ''' </summary>
 Public Class xESC320010
     Inherits Form
@@ -11,3 +12,4 @@ Public Class xESC320010
     End Sub
 
 End Class
+End Namespace
