@@ -10,8 +10,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Estructure;
-using LORVAVEX.MINETRA.Data.Enumerations;
-using LORVAVEX.MINETRA.Logic.Query;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Clases;
@@ -21,7 +19,6 @@ using LORVAVEX.EVRERA.EntityObjects;
 using SATProcessCore.BusinessLayer.Historics;
 using SATProcessCore.BusinessLayer.SATProcess;
 using SATProcessCore.BusinessLayer.SATWSProcess;
-using SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes;
 using System.Drawing;
 using System.Drawing.Imaging;
 

@@ -1,5 +1,4 @@
 using SATProcessCore.BusinessLayer.Service;
-using SATProcessCore.DataLayer.Helpers;
 using System;
 using System.Collections.Generic;
 using System.Drawing.Design;

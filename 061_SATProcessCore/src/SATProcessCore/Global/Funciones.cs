@@ -30,7 +30,6 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
 using SATDownloaderCore.Entidades;
 using SATDownloaderCore.Helpers;
 using SATDownloaderCore.Web.Services.PortalFacturacion;
-using SATProcessCore.EntityObjects.FielDownloader;
 
 namespace SATProcessCore.Global
 {

@@ -6,7 +6,6 @@ using System.Linq;
 using System.Windows.Forms;
 using SATProcessCore.Global;
 using HtmlAgilityPack;
-using ConsoftCore.Forms.Cursors;
 
 namespace SATProcessCore.BusinessLayer.Divisions
 {

@@ -8,7 +8,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
+using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
 using SATProcessCore.BusinessLayer.Configuration.Historics;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.BusinessLayer.Service;
@@ -16,7 +16,7 @@ using SATProcessCore.EntityObjects;
 using SATProcessCore.EntityObjects.Configuration.Historics;
 using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Enums.Historics;
-using SATProcessCore.EntityObjects.Enums.SolicitudSAT;
+using static SATProcessCore.EntityObjects.Enums.SolicitudSAT;
 using SATProcessCore.EntityObjects.Historics;
 using LORVAVEX.EVRERA.GLOBAL;
 

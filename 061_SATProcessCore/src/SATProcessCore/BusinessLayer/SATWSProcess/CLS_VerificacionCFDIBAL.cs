@@ -25,7 +25,6 @@ using System.Text;
 using SATProcessCore.BusinessLayer.WebScraping;
 using SATProcessCore.EntityObjects.MissingInvoices;
 using SATProcessCore.BusinessLayer.MissingInvoices;
-using SATProcessCore.EntityObjects.Dashboards;
 using SATProcessCore.EntityObjects.Historics;
 using SATProcessCore.BusinessLayer.Historics;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks;

@@ -1,5 +1,5 @@
 using System;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
+using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
 using LORVAVEX.EVRERA.BusinessLayer;
 using SATProcessCore.ProductsService;
 

@@ -18,7 +18,7 @@ using SATProcessCore.BusinessLayer.SATWSProcess;
 using SATProcessCore.DataLayer.Configuration.AutomaticDownloadParams;
 using SATProcessCore.DataLayer.Permissions;
 using SATProcessCore.EntityObjects;
-using SATProcessCore.EntityObjects.Enums.SolicitudSAT;
+using static SATProcessCore.EntityObjects.Enums.SolicitudSAT;
 using SATProcessCore.EntityObjects.Historics;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.EntityObjects.SATWSProcess;

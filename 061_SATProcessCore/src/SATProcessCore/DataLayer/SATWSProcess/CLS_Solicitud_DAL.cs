@@ -1,5 +1,4 @@
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ProjectFolders;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA.DataAccess;
 using SATProcessCore.EntityObjects.Enums;
@@ -13,9 +12,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ZeroSATLink;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ZeroSATLink;
-using SATProcessCore.EntityObjects.Proceso.ZeroSATLink;
 
 namespace SATProcessCore.DataLayer.SATWSProcess
 {

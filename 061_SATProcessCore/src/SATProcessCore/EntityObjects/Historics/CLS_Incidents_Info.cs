@@ -1,5 +1,5 @@
 using SATProcessCore.EntityObjects.Enums;
-using SATProcessCore.EntityObjects.Enums.SolicitudSAT;
+using static SATProcessCore.EntityObjects.Enums.SolicitudSAT;
 using System;
 
 namespace SATProcessCore.EntityObjects.Historics

@@ -1,4 +1,3 @@
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Enums;
 using System;
 
 namespace SATProcessCore.Exceptions.Historics

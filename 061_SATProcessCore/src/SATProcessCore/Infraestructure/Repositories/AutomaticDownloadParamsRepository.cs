@@ -1,5 +1,4 @@
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
-using SATProcessCore.EntityObjects.DownloadBook;
 using SATProcessCore.Infraestructure.Database.MinetraDB;
 
 namespace SATProcessCore.Infraestructure.Repositories

@@ -1,10 +1,8 @@
 using System;
 using System.ServiceModel;
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
-using SATProcessCore.EntityObjects.DownloadBook;
 using SATProcessCore.Infraestructure.Database.MinetraDB;
 using SATProcessCore.Infraestructure.WebServices.Consumer;
-using SATProcessCore.Shared.Errors;
 using SATProcessCore.SATProcessWS;
 
 namespace SATProcessCore.Infraestructure.Repositories

@@ -1,10 +1,7 @@
 using System;
 using System.Data;
 using System.Text;
-using SATProcessCore.EntityObjects.Customer;
-using SATProcessCore.EntityObjects.Project;
 using SATProcessCore.Infraestructure.Database.MinetraDB;
-using SATProcessCore.Shared.Errors;
 
 namespace SATProcessCore.Infraestructure.Repositories
 {

@@ -2,7 +2,7 @@ namespace SATProcessCore.Infraestructure.WebServices.Consumer
 {
     using global::SATProcessCore.Exceptions.Errors;
     using global::SATProcessCore.Shared.Errors;
-    using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
+    using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
     using System;
 
     /// <summary>

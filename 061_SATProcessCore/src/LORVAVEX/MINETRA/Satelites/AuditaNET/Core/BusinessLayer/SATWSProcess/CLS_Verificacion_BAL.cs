@@ -8,8 +8,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Interfaces;
 using LORVAVEX.MINETRA.CoreFoundation.Foundation.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Common;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Common;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;

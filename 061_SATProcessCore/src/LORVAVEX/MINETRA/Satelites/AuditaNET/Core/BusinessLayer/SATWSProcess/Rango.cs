@@ -1,11 +1,7 @@
 using System;
 using ConnectorSATCore.EntityObjects.Interfaces;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATReader;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Common;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA.SDKConnector.SAT.EntityObjects.Interfaces;
-using SAT_CancelaCFDi.Interfaz;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 {

@@ -2,15 +2,10 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using LORVAVEX.EVRERA;
-using SATProcessCore.LogicLayer.SIN_Encriptado;
 using LORVAVEX.EVRERA.BusinessLayer;
-using SATProcessCore.DataAccessLayer.SQL;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.LogicLayer.SAT_Conection;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.LogicLayer.Service;
 using SATProcessCore.EntityObjects.Configuration.Service;
 using SATProcessCore.Global;
 using System.Threading;
@@ -29,10 +24,7 @@ using System.Threading.Tasks;
 using Ionic.Zip;
 using SATProcessCore.BusinessLayer.SATProcess;
 using SATProcessCore.EntityObjects.Enums;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATDownloader;
 using LORVAVEX.MINETRA.CoreFoundation.Global;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Bitacora;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Bitacoras;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 {

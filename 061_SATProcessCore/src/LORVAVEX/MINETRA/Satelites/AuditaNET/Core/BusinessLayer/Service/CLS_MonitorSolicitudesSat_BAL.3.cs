@@ -1,11 +1,8 @@
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.Core.LogicLayer;
 using SATProcessCore.BusinessLayer.Divisions;
 using SATProcessCore.BusinessLayer.SATWSProcess;
-using SATProcessCore.EntityObjects.Base;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
-using SATProcessCore.EntityObjects.Enums.SATWSProcess;
 using SATProcessCore.EntityObjects.SATWSProcess;
 using SATProcessCore.Global;
 using System;

@@ -1,10 +1,6 @@
 #region Librerias
 
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.DataBinding.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.Repository.Kernel;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.Repository.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.Repository.SATWSProcess.Containers;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA.GLOBAL;
 using ServerZeroCore.BusinessLayer;
@@ -13,9 +9,6 @@ using ServerZeroCore.Global;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Service;
 using SATProcessCore.BusinessLayer.SATWSProcess;
-using SATProcessCore.DataAccessLayer;
-using SATProcessCore.DataAccessLayer.DataBinding;
-using SATProcessCore.DataAccessLayer.Repository.SATWS;
 using SATProcessCore.EntityObjects;
 using SATProcessCore.EntityObjects.Configuration;
 using SATProcessCore.Global;

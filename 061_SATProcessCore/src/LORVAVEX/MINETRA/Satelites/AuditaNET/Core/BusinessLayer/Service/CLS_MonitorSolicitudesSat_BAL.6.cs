@@ -8,7 +8,6 @@ using System.ServiceModel;
 using System.Threading;
 using System.Timers;
 
-using LORVAVEX.MINETRA.Satelites.SAT.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
@@ -17,15 +16,10 @@ using LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Common.PresentationLayer;
 using LORVAVEX.MINETRA.CoreFoundation.DTS.Localizador;
 using LORVAVEX.MINETRA.CoreFoundation.DTS.Palomita;
-using LORVAVEX.MINETRA.Library.MinetraLogic.Seguridad;
 using LORVAVEX.MINETRA.CoreFoundation.DTS.FiscalPeriods;
 using SATProcessCore.EntityObjects;
 using SATProcessCore.EntityObjects.DownloadCenter;
-using SATProcessCore.EntityObjects.DownloadCenter.Calculations;
 using SATProcessCore.Global;
-using SATProcessCore.Cryptography;
-using LORVAVEX.MINETRA.DataAccessLayer;
-using LORVAVEX.MINETRA.DataAccessLayer.BaseClasses;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.EntityObjects.Permissions;
@@ -34,7 +28,6 @@ using SATProcessCore.DataLayer.Permissions;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Service;
-using SATProcessCore.BusinessLayer.DownloadCenter.Calculations;
 using SATProcessCore.EntityObjects.Enums;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service

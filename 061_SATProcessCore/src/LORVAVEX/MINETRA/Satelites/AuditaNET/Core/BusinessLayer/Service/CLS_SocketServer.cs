@@ -1,8 +1,6 @@
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.TcpSocket;
-using SATProcessCore.BusinessLayer.Server;
-using SATProcessCore.EntityObjects.Server;
 using SATProcessCore.Global;
 using System;
 using System.Collections.Generic;

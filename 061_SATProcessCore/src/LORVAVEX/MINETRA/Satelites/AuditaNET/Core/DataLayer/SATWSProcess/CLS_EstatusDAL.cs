@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
+{
+    public class CLS_EstatusDAL
+    {
+    }
+}

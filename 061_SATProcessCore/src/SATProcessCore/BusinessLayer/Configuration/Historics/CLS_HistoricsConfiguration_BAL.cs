@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Configuration.Historics
+{
+    public class CLS_HistoricsConfiguration_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Management
+{
+    public class CLS_ProjectManager_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Permissions
+{
+    public class CLS_ProjectPermissionFactory_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.WebScraping
+{
+    public class CLS_ScrapingControl_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.DataLayer.Configuration.Service
+{
+    public class CLS_Configuration_DAL
+    {
+    }
+}

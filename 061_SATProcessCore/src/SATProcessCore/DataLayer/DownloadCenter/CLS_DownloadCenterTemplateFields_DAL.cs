@@ -1,0 +1,6 @@
+namespace SATProcessCore.DataLayer.DownloadCenter
+{
+    public class CLS_DownloadCenterTemplateFields_DAL
+    {
+    }
+}

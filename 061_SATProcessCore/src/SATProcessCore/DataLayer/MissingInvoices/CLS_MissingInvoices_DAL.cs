@@ -1,0 +1,6 @@
+namespace SATProcessCore.DataLayer.MissingInvoices
+{
+    public class CLS_MissingInvoices_DAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.DataLayer.SATProcess
+{
+    public class CLS_BitacoraCanceladosSAT_DAL
+    {
+    }
+}

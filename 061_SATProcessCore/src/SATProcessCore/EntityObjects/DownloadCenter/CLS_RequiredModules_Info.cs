@@ -1,0 +1,6 @@
+namespace SATProcessCore.EntityObjects.DownloadCenter
+{
+    public class CLS_RequiredModules_Info
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.Infraestructure.Database.MinetraDB
+{
+    public class DefaultCrudMinetra
+    {
+    }
+}

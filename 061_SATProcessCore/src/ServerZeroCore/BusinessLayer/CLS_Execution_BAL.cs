@@ -1,0 +1,6 @@
+namespace ServerZeroCore.BusinessLayer
+{
+    public class CLS_Execution_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace ServerZeroCore.EntityObjects
+{
+    public class CLS_GeneralConfig_Info
+    {
+    }
+}

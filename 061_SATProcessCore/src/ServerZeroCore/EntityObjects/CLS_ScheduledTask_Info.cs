@@ -1,0 +1,6 @@
+namespace ServerZeroCore.EntityObjects
+{
+    public class CLS_ScheduledTask_Info
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace ServerZeroCore.Global
+{
+    public static class Funciones
+    {
+    }
+}
