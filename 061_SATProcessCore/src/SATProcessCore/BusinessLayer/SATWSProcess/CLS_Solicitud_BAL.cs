@@ -531,7 +531,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             try
             {
                 string coneccionstring = string.Empty;
-                CLS_Project_Info Projectbyid = permission.GetProjectById(projectID);
+                EntityObjects.Permissions.Project Projectbyid = permission.GetProjectById(projectID);
                 coneccionstring = Projectbyid.EbookConnectionString;
                 return SolicitudDAL.getSolicitudMultiEmpresa(anio, numbermonth, coneccionstring);
             }
@@ -624,7 +624,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
         }
         public static string getConneccion(int projectID, CLS_ProjectPermissionFactory_BAL.eSourceData sourceData)
         {
-            CLS_Project_Info Projectbyid = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance(sourceData).GetProjectById(projectID);
+            EntityObjects.Permissions.Project Projectbyid = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance(sourceData).GetProjectById(projectID);
             return Projectbyid.EbookConnectionString;
         }
         public DataTable VerificarAuditaNet(DataTable dt)

@@ -964,7 +964,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
             metaSatControlBAL.CargarEstructuraTabla(meta);
             GetMetadata(meta, fileName);
             metaSatBAL.ImportMetadata(meta, ProjectID);
-            var tipo = invoiceType == InvoiceType.Emited ? CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitido : CLS_SolicitudUsuario_Info.Tipo_Comprobante.Recibido;
+            var tipo = invoiceType == InvoiceType.Emited ? CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos : CLS_SolicitudUsuario_Info.Tipo_Comprobante.Recibidos;
             var solicitudUsuario = new CLS_SolicitudUsuario_Info
             {
                 FechaInicial = startDate,

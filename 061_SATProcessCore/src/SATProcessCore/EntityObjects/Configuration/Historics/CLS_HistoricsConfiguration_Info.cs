@@ -1,6 +1,7 @@
 using SATProcessCore.EntityObjects.Enums.Historics;
 using System.Collections.Generic;
 using SATProcessCore.SATProcessWS;
+using ExecutionType = SATProcessCore.EntityObjects.Enums.Historics.ExecutionType;
 using SATCore = SATProcessCore.EntityObjects.Configuration.Service;
 using ServerZeroCore.Global;
 

@@ -146,7 +146,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // is one reconciliation row per day in the range, no day is still missing that
                 // type with Estatus 0, and the metadata-vs-CFDI difference adds up to zero across
                 // the range.
-                if (userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.TipoComprobanteSAT.Emitido)
+                if (userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos)
                     cuadresTerminados = cuadres.Count == dias && !cuadres.Any(x => x.TipoComprobantesFaltantes == eMissingInvoiceType.Emitidos && x.Estatus == 0) && cuadres.Sum(x => x.DiferenciaEmitidasMetaVsCFDI) == 0;
                 else
                     cuadresTerminados = cuadres.Count == dias && !cuadres.Any(x => x.TipoComprobantesFaltantes == eMissingInvoiceType.Recibidos && x.Estatus == 0) && cuadres.Sum(x => x.DiferenciaRecibidasMetaVsCFDI) == 0;

@@ -58,7 +58,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     // this IdInterno.
                     bool completeUserRequest = false;
                     if (completeCentralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Detenido)
-                        || completeCentralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Enespera))
+                        || completeCentralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.EnEspera))
                     {
                         // For a check request, the completion helpers are skipped. It counts as
                         // done once no SAT requests remain for it.
@@ -192,7 +192,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 {
                     bool completeUserRequest = false;
                     if (centralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Detenido)
-                        || centralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Enespera))
+                        || centralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.EnEspera))
                     {
                         if (!centralRequest.IsACheck)
                         {
