@@ -3,7 +3,7 @@ using System.Linq;
 using System.Reflection;
 using System.Security.Policy;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 {

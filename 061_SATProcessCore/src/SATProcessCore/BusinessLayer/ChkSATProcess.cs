@@ -6,7 +6,7 @@ namespace SATProcessCore.BusinessLayer
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
     using LORVAVEX.EVRERA.DataAccess;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using SATProcessCore.BusinessLayer.Books;
     using SATProcessCore.BusinessLayer.DownloadCenter;
     using SATProcessCore.BusinessLayer.Historics;

@@ -23,7 +23,7 @@ using SATProcessCore.Exceptions.Errors;
 using Newtonsoft.Json;
 using System.Net.NetworkInformation;
 using SATProcessCore.BusinessLayer.Service;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;

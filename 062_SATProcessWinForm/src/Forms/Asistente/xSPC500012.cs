@@ -20,7 +20,7 @@ using LORVAVEX.MINETRA.WinForms.BackgroundTask;
 using LORVAVEX.MINETRA.WinForms.Forms.Estuder.DigitalProcedures;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.BusinessLayer.Configuration.Service;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.Permissions;

@@ -8,7 +8,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Systema;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.SFF.Info;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.DownloadCenter.Interfaces;

@@ -18,7 +18,7 @@ using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Enums.Historics;
 using static SATProcessCore.EntityObjects.Enums.SolicitudSAT;
 using SATProcessCore.EntityObjects.Historics;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace SATProcessCore.BusinessLayer.Historics
 {

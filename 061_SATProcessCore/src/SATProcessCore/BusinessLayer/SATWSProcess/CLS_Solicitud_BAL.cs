@@ -33,7 +33,7 @@ using SATProcessCore.Global;
 using SATProcessCore.BusinessLayer.Configuration.Service;
 using SATProcessCore.EntityObjects.Configuration.Service;
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.EntityObjects.Permissions;
 using Funciones = SATProcessCore.Global.Funciones;
 

@@ -25,7 +25,7 @@ using SATProcessCore.Global;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.Properties;
 using System;
 using System.Collections.Generic;

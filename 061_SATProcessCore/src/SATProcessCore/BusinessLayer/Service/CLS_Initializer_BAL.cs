@@ -6,7 +6,7 @@ using SATProcessCore.BusinessLayer.Configuration.Service;
 using SATProcessCore.Global;
 using SATProcessCore.Properties;
 using SATProcessCore.BusinessLayer.Permissions;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace SATProcessCore.BusinessLayer.Service
 {

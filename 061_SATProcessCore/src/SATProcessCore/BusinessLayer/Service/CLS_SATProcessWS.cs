@@ -1,5 +1,5 @@
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.Global;
 using SATProcessCore.SATProcessWS;
 using System;

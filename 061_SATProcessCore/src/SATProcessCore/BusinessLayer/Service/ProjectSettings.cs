@@ -1,7 +1,7 @@
 namespace SATProcessCore.BusinessLayer.Service
 {
     using System;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
     using SATProcessCore.BusinessLayer.SATWSProcess;
     using SATProcessCore.Global;

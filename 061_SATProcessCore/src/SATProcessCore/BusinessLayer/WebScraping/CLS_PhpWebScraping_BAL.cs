@@ -6,7 +6,7 @@ using System.IO;
 using System.Xml;
 using System.Text.RegularExpressions;
 
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using ReaderCFDI.Import;
 using ReaderCFDI.Loader;
 using ImportCFDI.BusinessLayer;

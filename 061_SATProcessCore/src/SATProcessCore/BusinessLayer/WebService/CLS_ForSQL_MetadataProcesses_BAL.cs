@@ -1,5 +1,5 @@
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Configuration.InvoiceVolume.Services;
 using SATProcessCore.BusinessLayer.SATWSProcess;

@@ -1,7 +1,7 @@
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global
 {
     using LORVAVEX.EVRERA.BusinessLayer;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using System.Data.SqlClient;
 
     [System.Reflection.Obfuscation(Feature = "apply to member * when method or constructor: virtualization", Exclude = false)]

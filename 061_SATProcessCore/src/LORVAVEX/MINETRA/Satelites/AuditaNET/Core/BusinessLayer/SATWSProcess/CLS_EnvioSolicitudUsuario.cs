@@ -9,7 +9,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.BusinessLayer.SATWSProcess;

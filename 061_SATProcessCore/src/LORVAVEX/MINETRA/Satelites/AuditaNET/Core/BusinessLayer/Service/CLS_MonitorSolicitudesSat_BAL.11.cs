@@ -4,7 +4,7 @@ using Microsoft.Win32.TaskScheduler;
 using ReaderCFDI;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA.GLOBAL.MODELINTERFACES;
 using SATDownloaderCore;
 using SATProcessCore.BusinessLayer.DownloadCenter;

@@ -2,7 +2,7 @@
 
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using ServerZeroCore.BusinessLayer;
 using ServerZeroCore.EntityObjects;
 using ServerZeroCore.Global;
