@@ -27,9 +27,6 @@ using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
-using SATDownloaderCore.Entidades;
-using SATDownloaderCore.Helpers;
-using SATDownloaderCore.Web.Services.PortalFacturacion;
 
 namespace SATProcessCore.Global
 {

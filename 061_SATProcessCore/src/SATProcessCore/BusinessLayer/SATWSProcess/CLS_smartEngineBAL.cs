@@ -6,7 +6,6 @@ using ConnectorSATCore.Requester;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using SATDownloaderCore.Core.BusinessLayer;
 using SATProcessCore.BusinessLayer.Configuration.Historics;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.Divisions;

@@ -6,23 +6,18 @@ using System.Security.Cryptography.X509Certificates;
 using Ionic.Zip;                 // Paquete ZIP
 
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.Global;
 
 using SATProcessCore.EntityObjects;
 using SATProcessCore.DataLayer;
 using SATProcessCore.DataLayer.SATProcess;
 using SATProcessCore.BusinessLayer.SATWSProcess;
 using SATProcessCore.Global;
-using LORVAVEX.EVRERA.BusinessLayer.Conecction;
-using LORVAVEX.EVRERA.BusinessLayer.Exceptions;
-using LORVAVEX.EVRERA.DataLayer.Permissions;
 using System.Xml.Serialization;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using SATProcessCore.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.EVRERA.BusinessLayer.SATWSProcess;
 using SATProcessCore.BusinessLayer.Permissions;
 using LORVAVEX.MINETRA.CoreFoundation.System;
 using ReaderCFDI.Loader;

@@ -4,8 +4,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Corp.BusinessLayer;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.Interfaces;
-using LORVAVEX.EVRERA.Structures;
 using SATProcessCore.EntityObjects.Permissions;
 using System;
 using System.Data;

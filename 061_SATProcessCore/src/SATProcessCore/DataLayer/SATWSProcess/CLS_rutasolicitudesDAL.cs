@@ -1,6 +1,5 @@
 using System;
 using System.Data;
-using LORVAVEX.EVRERA.Systems;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;

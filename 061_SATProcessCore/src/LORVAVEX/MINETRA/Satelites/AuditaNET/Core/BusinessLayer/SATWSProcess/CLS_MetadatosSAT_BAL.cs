@@ -1,4 +1,3 @@
-using LORVAVEX.EVRERA.DataAccess.Infrastructure;
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -1,7 +1,6 @@
 using System;
 using ConnectorSATCore.EntityObjects.Interfaces;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.EVRERA.SDKConnector.SAT.EntityObjects.Interfaces;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 {

@@ -6,8 +6,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Connector.SAT.EntityObjects.CFDReports;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.EVRERA.FUNCIONES;
-using SATDownloaderCore.BusinessLayer.QueueMode;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using SATProcessCore.BusinessLayer;

@@ -1,13 +1,10 @@
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using SATProcessCore.EntityObjects.Enums;
 using Newtonsoft.Json.Linq;
-using SATDownloaderCore.BusinessLayer.Service.Method;
-using SATDownloaderCore.ConnectorSATCore.BusinessLayer;
 using SAT_CL.Descarga_Masiva;
 using SAT_CL.Descarga_Masiva.CustomException;
 using SAT_CL.ExtraccionXML;
 using SAT_CL.Publicacion;
-using SATDownloaderCore.BusinessLayer;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
