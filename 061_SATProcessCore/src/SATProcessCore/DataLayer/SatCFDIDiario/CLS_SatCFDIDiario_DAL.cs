@@ -2,6 +2,7 @@ using SATProcessCore.Exceptions.Errors;
 using SATProcessCore.Infraestructure.Database.ConsoftDBProjects;
 using SATProcessCore.Infraestructure.Logger;
 using SATProcessCore.Infraestructure.Repositories;
+using SATProcessCore.Shared.Errors;
 using System;
 
 namespace SATProcessCore.DataLayer.SatCFDIDiario

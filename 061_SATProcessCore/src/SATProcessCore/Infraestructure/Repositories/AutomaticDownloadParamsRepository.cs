@@ -1,13 +1,13 @@
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
-using SATProcessCore.Infraestructure.Database.MinetraDB;
+using SATProcessCore.Infraestructure.Database.ConsoftDB;
 
 namespace SATProcessCore.Infraestructure.Repositories
 {
     /// <summary>
-    /// All CRUD behaviour comes from DefaultCrudMinetra, bound to the given book and connection
+    /// All CRUD behaviour comes from DefaultCrudConsoft, bound to the given book and connection
     /// string.
     /// </summary>
-    public class AutomaticDownloadParamsRepository : DefaultCrudMinetra
+    public class AutomaticDownloadParamsRepository : DefaultCrudConsoft
     {
         public AutomaticDownloadParamsRepository(string bookName, string connectionString = "") : base(bookName, connectionString) {}
     }

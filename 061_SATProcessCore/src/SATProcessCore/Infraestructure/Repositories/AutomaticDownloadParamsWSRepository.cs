@@ -3,6 +3,7 @@ using System.ServiceModel;
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
 using SATProcessCore.Infraestructure.Database.MinetraDB;
 using SATProcessCore.Infraestructure.WebServices.Consumer;
+using SATProcessCore.Shared.Errors;
 using SATProcessCore.SATProcessWS;
 
 namespace SATProcessCore.Infraestructure.Repositories

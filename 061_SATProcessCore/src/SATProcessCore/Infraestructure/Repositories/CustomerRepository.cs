@@ -1,11 +1,12 @@
 using System;
 using System.Data;
 using System.Text;
-using SATProcessCore.Infraestructure.Database.MinetraDB;
+using SATProcessCore.Infraestructure.Database.ConsoftDB;
+using SATProcessCore.Shared.Errors;
 
 namespace SATProcessCore.Infraestructure.Repositories
 {
-    public class CustomerRepository : DefaultCrudMinetra
+    public class CustomerRepository : DefaultCrudConsoft
     {
         public CustomerRepository(string bookName, string connectionString = "") : base(bookName, connectionString) {}
 

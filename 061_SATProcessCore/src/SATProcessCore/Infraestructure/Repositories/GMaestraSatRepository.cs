@@ -7,6 +7,7 @@ using SATProcessCore.Infraestructure.Database.ConsoftDB;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Helpers;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.ValueObjects;
+using SATProcessCore.Shared.Errors;
 using System;
 using System.Data;
 using System.Text;

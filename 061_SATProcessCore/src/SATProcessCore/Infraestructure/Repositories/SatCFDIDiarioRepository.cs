@@ -5,6 +5,7 @@ using SATProcessCore.Exceptions.Errors;
 using SATProcessCore.Infraestructure.Database.ConsoftDB;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Helpers;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
+using SATProcessCore.Shared.Errors;
 
 namespace SATProcessCore.Infraestructure.Repositories
 {

@@ -1,6 +1,7 @@
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using SATProcessCore.Exceptions.Errors;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
+using SATProcessCore.Shared.Errors;
 using System;
 using System.ComponentModel.Design;
 

@@ -6,6 +6,7 @@ using SATProcessCore.Exceptions.Errors;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Helpers;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.ValueObjects;
+using SATProcessCore.Shared.Errors;
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -7,6 +7,7 @@ using SATProcessCore.Global;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
 using SATProcessCore.Infraestructure.Database.ConsoftDBProjects.Interfaces;
 using SATProcessCore.Infraestructure.Logger;
+using SATProcessCore.Shared.Errors;
 
 namespace SATProcessCore.Infraestructure.Database.ConsoftDBProjects
 {

@@ -9,6 +9,7 @@ using SATProcessCore.Global;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
 using SATProcessCore.Infraestructure.Database.ConsoftDBProjects.Interfaces;
 using SATProcessCore.Infraestructure.Logger;
+using SATProcessCore.Shared.Errors;
 using System;
 using System.Collections.Generic;
 using System.Security.Cryptography.X509Certificates;

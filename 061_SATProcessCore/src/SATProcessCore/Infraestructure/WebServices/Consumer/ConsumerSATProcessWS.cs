@@ -4,6 +4,7 @@ using System.ServiceModel.Channels;
 using LORVAVEX.EVRERA.BusinessLayer;
 using SATProcessCore.Exceptions;
 using SATProcessCore.Exceptions.Errors;
+using SATProcessCore.Shared.Errors;
 using SATProcessCore.SATProcessWS;
 
 namespace SATProcessCore.Infraestructure.WebServices.Consumer

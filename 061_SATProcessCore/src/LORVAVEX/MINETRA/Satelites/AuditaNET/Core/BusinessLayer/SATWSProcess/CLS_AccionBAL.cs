@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
+{
+    public class CLS_AccionBAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess
+{
+    public class CLS_SolicitudInfo02
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer
+{
+    public class CLS_BookStructureAutomaticDownloadParameters
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Configuration.AutomaticDownloadParams
+{
+    public class CLS_AutomaticDownloadParams_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Configuration.InvoiceVolume.Services
+{
+    public class CustomersService
+    {
+    }
+}

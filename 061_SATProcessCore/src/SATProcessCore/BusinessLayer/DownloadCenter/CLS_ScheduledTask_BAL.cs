@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.DownloadCenter
+{
+    public class CLS_ScheduledTask_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Historics
+{
+    public class CLS_HistoricAnalysisFactory_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Procesos
+{
+    public class CLS_LorvavexProcess_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.SATProcess
+{
+    public class CLS_CuadresDiariosBAL
+    {
+    }
+}

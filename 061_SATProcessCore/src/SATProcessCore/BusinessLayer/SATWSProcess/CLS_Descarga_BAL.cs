@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.SATWSProcess
+{
+    public class CLS_Descarga_BAL
+    {
+    }
+}

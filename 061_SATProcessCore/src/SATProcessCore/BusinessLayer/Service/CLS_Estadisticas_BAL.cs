@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.Service
+{
+    public class CLS_Estadisticas_BAL
+    {
+    }
+}

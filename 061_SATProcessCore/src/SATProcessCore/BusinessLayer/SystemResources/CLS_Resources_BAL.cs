@@ -1,0 +1,6 @@
+namespace SATProcessCore.BusinessLayer.SystemResources
+{
+    public class CLS_Resources_BAL
+    {
+    }
+}

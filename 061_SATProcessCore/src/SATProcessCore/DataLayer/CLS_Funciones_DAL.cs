@@ -1,0 +1,6 @@
+namespace SATProcessCore.DataLayer
+{
+    public class CLS_Funciones_DAL
+    {
+    }
+}

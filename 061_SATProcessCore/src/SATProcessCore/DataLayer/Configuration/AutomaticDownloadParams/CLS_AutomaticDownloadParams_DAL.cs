@@ -1,0 +1,6 @@
+namespace SATProcessCore.DataLayer.Configuration.AutomaticDownloadParams
+{
+    public class CLS_AutomaticDownloadParams_DAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace SATProcessCore.DataLayer.Customers
+{
+    public class CLS_Customer_DAL
+    {
+    }
+}

@@ -1,6 +1,0 @@
-namespace SATProcessCore.Infraestructure.Database.MinetraDB
-{
-    public class DefaultCrudMinetra
-    {
-    }
-}
