@@ -164,12 +164,12 @@ namespace SATProcessCore.DataLayer.Books
 
         /// <summary>
         /// Field values of an entity for InsertinBook/UpdateinBook; enums are stored as numbers,
-        /// arrays as comma-separated numbers, null values are left out.
+        /// arrays as comma-separated numbers, null values and the excluded properties are left out.
         /// </summary>
-        public static List<CLS_FieldValues> ToFields(object data)
+        public static List<CLS_FieldValues> ToFields(object data, params string[] exclude)
         {
             List<CLS_FieldValues> fields = new List<CLS_FieldValues>();
-            foreach (PropertyInfo property in Columns(data.GetType()))
+            foreach (PropertyInfo property in Columns(data.GetType()).Where(p => !exclude.Contains(p.Name)))
             {
                 object value = property.GetValue(data);
                 if (value == null)
