@@ -1,6 +1,34 @@
+using System.Collections;
+using System.Data;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
+using SATProcessCore.DataLayer.Books;
+using SATProcessCore.EntityObjects.DownloadCenter;
+
 namespace SATProcessCore.BusinessLayer
 {
+    /// <summary>
+    /// Per-company log of the compliance opinion downloads of the scheduled documents (book BitacoraOpinionCumplimiento, same
+    /// columns as the scheduled document log).
+    /// </summary>
     public class BitacoraOpinionCumplimientoBAL
     {
+        public const string BookName = "BitacoraOpinionCumplimiento";
+        private readonly string TemplateVersion = "1.0.0.1";
+        private readonly CLS_BookTable Table;
+
+        public BitacoraOpinionCumplimientoBAL(string ConnectionString)
+        {
+            Table = new CLS_BookTable(BookName, ConnectionString);
+        }
+
+        public DataTable GetLogBySchedulingDocumentId(int SchedulingDocumentId)
+        {
+            return Table.Select("ScheduledDocumentId = @Id", new Hashtable { { "@Id", SchedulingDocumentId } }, "NUM_DOC");
+        }
+
+        public CLS_BookStructure GetBookStructure(string AssemblyName)
+        {
+            return CLS_BookTable.GetBookStructure(AssemblyName, BookName, TemplateVersion, typeof(CLS_ScheduledDocumentLog_Info));
+        }
     }
 }

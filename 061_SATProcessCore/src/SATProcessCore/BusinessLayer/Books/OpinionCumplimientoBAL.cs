@@ -1,6 +1,19 @@
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
+using SATProcessCore.DataLayer.Books;
+
 namespace SATProcessCore.BusinessLayer
 {
+    /// <summary>
+    /// Compliance opinions downloaded for the project's companies (book OpinionCumplimiento).
+    /// </summary>
     public class OpinionCumplimientoBAL
     {
+        public const string BookName = "OpinionCumplimiento";
+        private readonly string TemplateVersion = "1.0.0.1";
+
+        public CLS_BookStructure GetBookStructure(string AssemblyName)
+        {
+            return CLS_BookTable.GetBookStructure(AssemblyName, BookName, TemplateVersion, "RFC,TEXTO,13", "Fecha,FECHA,0", "SchedulingDocumentId,NUMERO,0", "Sentido,TEXTO,50", "Archivo,TEXTO,4000");
+        }
     }
 }

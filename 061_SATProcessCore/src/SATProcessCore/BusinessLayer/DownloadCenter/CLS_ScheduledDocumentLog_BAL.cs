@@ -25,8 +25,8 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
 
         /// <summary>
         /// Adds a step to the log of the request's scheduled document. With findLast, the last
-        /// step logged for the same request is updated instead, so a step that repeats is kept
-        /// once with its latest message and time.
+        /// row of the same request and step is updated instead (its attempt count goes up), so a
+        /// step that repeats is kept once with its latest message and time.
         /// </summary>
         public CLS_ScheduledDocumentLog_Info SaveLog(CLS_SolicitudUsuario_Info userRequest, eLogType logType, string step, string message, bool findLast, eLogLevel logLevel = eLogLevel.UserAndSupport)
         {
@@ -35,19 +35,22 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
 
             CLS_ScheduledDocumentLog_Info log = null;
             if (findLast)
-                log = CLS_BookTable.ToObject<CLS_ScheduledDocumentLog_Info>(Table.SelectFirst("UserRequestId = @UserRequestId", new Hashtable { { "@UserRequestId", userRequest.IdInterno } }, "NUM_DOC DESC"));
+                log = CLS_BookTable.ToObject<CLS_ScheduledDocumentLog_Info>(Table.SelectFirst("Request = @Request AND DescriptionStep = @Step", new Hashtable { { "@Request", userRequest.IdInterno }, { "@Step", step } }, "NUM_DOC DESC"));
 
             if (log == null)
-                log = new CLS_ScheduledDocumentLog_Info { InitialDate = DateTime.Now };
+                log = new CLS_ScheduledDocumentLog_Info();
 
             log.ScheduledDocumentId = userRequest.ScheduledDocumentID;
-            log.UserRequestId = userRequest.IdInterno;
             log.ProjectId = userRequest.IdProject;
-            log.ProjectName = userRequest.NombreProyecto;
-            log.EndDate = DateTime.Now;
+            log.RFC = userRequest.NombreProyecto;
+            log.Request = userRequest.IdInterno;
+            log.StartDate = userRequest.FechaInicial;
+            log.EndDate = userRequest.FechaFinal;
+            log.Date = DateTime.Now;
+            log.DescriptionStep = step;
+            log.ErrorMessage = message;
+            log.NumberAttempt++;
             log.LogType = logType;
-            log.Step = step;
-            log.Message = message;
             log.LogLevel = logLevel;
             log.Id = Table.Save(log.Id, CLS_BookTable.ToFields(log));
             return log;
