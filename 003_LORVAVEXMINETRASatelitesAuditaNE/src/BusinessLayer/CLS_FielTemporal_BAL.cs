@@ -38,6 +38,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             fielTemporalDAL = new CLS_FielTemporal_DAL();
             BookName = "Aud_FielTemporal";
         }
+
+        /// <summary>
+        /// Reads and saves the FIEL of the project whose book database is ConnectionString.
+        /// </summary>
+        public CLS_FielTemporal_BAL(string ConnectionString) : this()
+        {
+            this.ConnectionString = ConnectionString;
+            fielTemporalDAL.ConnectionString = ConnectionString;
+        }
         #endregion
 
         #region Methods
