@@ -148,12 +148,13 @@ namespace SATProcessCore.DataLayer.Books
         }
 
         /// <summary>
-        /// Columns of an entity: every public read-write property except Id (NUM_DOC) and lists.
+        /// Columns of an entity: every public read-write property except Id/ID (NUM_DOC), the
+        /// IsNullObject marker and lists.
         /// </summary>
         private static IEnumerable<PropertyInfo> Columns(Type type)
         {
             return type.GetProperties(BindingFlags.Public | BindingFlags.Instance)
-                .Where(p => p.CanRead && p.CanWrite && p.Name != "Id" && p.GetIndexParameters().Length == 0
+                .Where(p => p.CanRead && p.CanWrite && p.Name != "Id" && p.Name != "ID" && p.Name != "IsNullObject" && p.GetIndexParameters().Length == 0
                     && (p.PropertyType.IsValueType || p.PropertyType == typeof(string) || p.PropertyType.IsArray));
         }
 
@@ -195,7 +196,7 @@ namespace SATProcessCore.DataLayer.Books
         }
 
         /// <summary>
-        /// Entity from a row of its book: NUM_DOC goes to Id and each column to the property of
+        /// Entity from a row of its book: NUM_DOC goes to Id (or ID) and each column to the property of
         /// the same name; missing columns and NULLs keep the default.
         /// </summary>
         public static T ToObject<T>(DataRow row) where T : new()
@@ -203,7 +204,7 @@ namespace SATProcessCore.DataLayer.Books
             if (row == null)
                 return default(T);
             T entity = new T();
-            PropertyInfo id = typeof(T).GetProperty("Id");
+            PropertyInfo id = typeof(T).GetProperty("Id") ?? typeof(T).GetProperty("ID");
             if (id != null && row.Table.Columns.Contains("NUM_DOC") && row["NUM_DOC"] != DBNull.Value)
                 id.SetValue(entity, Convert.ToInt32(row["NUM_DOC"]));
             foreach (PropertyInfo property in Columns(typeof(T)))
