@@ -190,7 +190,7 @@ namespace SATProcessCore.BusinessLayer.Service
 
                 // Single quotes are doubled so the request id can be placed inside the quoted
                 // SQL-style filter. A null IdSolicitud leaves the quotes empty.
-                var filter = $"{CLS_DescargaInfo.Propiedades.IdSolicitud}='{WSSolicitud.IdSolicitud?.Replace("'", "''")}'";
+                var filter = $"{CLS_DescargaInfo.FieldNames.IdSolicitud}='{WSSolicitud.IdSolicitud?.Replace("'", "''")}'";
                 Descargas = DescargaBAL.GetEntityObjectByFilter(filter);
                 if (Descargas != null && Descargas.Count > 0)
                 {
@@ -318,7 +318,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 SATProcessCore.BusinessLayer.SATWSProcess.CLS_Descarga_BAL DescargaBAL = new BusinessLayer.SATWSProcess.CLS_Descarga_BAL(ConnectionString);
                 List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo> Descargas = new List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo>();
 
-                var filter = $"{LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo.Propiedades.IdSolicitud}='{solicitudInfoSAT.IdSolicitud?.Replace("'", "''")}'";
+                var filter = $"{LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo.FieldNames.IdSolicitud}='{solicitudInfoSAT.IdSolicitud?.Replace("'", "''")}'";
                 Descargas = DescargaBAL.GetEntityObjectByFilter(filter);
                 // A null result is treated as failure, while an empty list reaches
                 // ExecuteExtraccionAutomatica, which also returns 1004.
