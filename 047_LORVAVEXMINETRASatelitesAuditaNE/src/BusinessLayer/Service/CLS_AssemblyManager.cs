@@ -13,6 +13,34 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
     /// </summary>
     public class CLS_AssemblyManager
     {
+        /// <summary>
+        /// Progress of a running add-on: caption, text and percentage.
+        /// </summary>
+        public class FeedBackInfo
+        {
+            public string Caption { get; set; }
+            public string Description { get; set; }
+            public int Progress { get; set; }
+        }
+
+        /// <summary>
+        /// Channel an add-on reports its progress through; the host decides what to do with it.
+        /// </summary>
+        public class FeedBack
+        {
+            private readonly Action<FeedBackInfo> Receiver;
+
+            public FeedBack(Action<FeedBackInfo> receiver)
+            {
+                Receiver = receiver;
+            }
+
+            public void SendFeedBack(FeedBackInfo info)
+            {
+                Receiver?.Invoke(info);
+            }
+        }
+
         //Domain where we're going to load a DLL
         private AppDomain LoadedAssembly;
         /// <summary>

@@ -13,7 +13,7 @@ using System.Text;
 using GLOBAL = LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.EntityObjects.Historics;
 using SATProcessCore.EntityObjects.Enums.Historics;
-using SATProcessCore.EntityObjects.Enums.Search;
+using static SATProcessCore.EntityObjects.Enums.Search;
 using SATProcessCore.EntityObjects.SATWSProcess;
 using SATProcessCore.Properties;
 

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using SATProcessCore.EntityObjects.DownloadCenter;
-using ServerZeroCore.Global.Enumeradores;
+using static ServerZeroCore.Global.Enumeradores;
 
 namespace SATProcessCore.BusinessLayer.DownloadCenter.Interfaces
 {
