@@ -1,18 +1,12 @@
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using SATProcessCore.EntityObjects.Enums;
 using Newtonsoft.Json.Linq;
-using SAT_CL.Descarga_Masiva;
-using SAT_CL.Descarga_Masiva.CustomException;
-using SAT_CL.ExtraccionXML;
-using SAT_CL.Publicacion;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Linq;
 using SATProcessCore.BusinessLayer.Service;
 using System.Threading;
-using SAT_CL;
-using SAT_CL.CertificadoCSD;
 using Status = SATProcessCore.EntityObjects.Enums.SolicitudSAT.Status;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
