@@ -3,6 +3,9 @@ using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global;
+#if SATPROCESSCORE
+using SATProcessCore.Global;
+#endif
 using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service

@@ -46,6 +46,14 @@ namespace SATProcessCore.Global
         [ThreadStatic]
         private static bool writingEventLog;
 
+        /// <summary>
+        /// Description attribute of an enum value (its name when it has none).
+        /// </summary>
+        public static string GetEnumDescription(this Enum value)
+        {
+            return LORVAVEX.EVRERA.Funciones.GetEnumDescription(value);
+        }
+
         public static string GenerateId()
         {
             return Guid.NewGuid().ToString();

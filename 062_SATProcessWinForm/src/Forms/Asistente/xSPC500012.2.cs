@@ -88,9 +88,9 @@ namespace SATProcessWinForm.Forms.Asistente
                         {
                             Automatic = true,
                             Manual = false,
-                            ExecutionType = eExecutionType.Automatica,
+                            ExecutionType = eExecutionType.RECURRENTE,
                             DocumentKey = item.DocumentKey,
-                            Status = eStatus.Pendiente,
+                            Status = eStatus.TOSTART,
                             Result = string.Empty
                         };
 
@@ -113,7 +113,7 @@ namespace SATProcessWinForm.Forms.Asistente
                                 {
                                     CompanyId = project.Id,
                                     Company = project.Name,
-                                    Status = eStatus.Pendiente
+                                    Status = eStatus.TOSTART
                                 };
                                 
                                 // Each project is read through its own connection string only to

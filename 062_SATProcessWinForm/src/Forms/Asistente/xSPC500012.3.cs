@@ -364,7 +364,7 @@ namespace SATProcessWinForm.Forms.Asistente
 
                 if (RepasoDiarioCheckEdit.Checked)
                 {
-                    TaskInfo = new CLS_Task_Info("Repaso diario", new DateTime(2000, 1, 1, RepasoDiarioDateEdit.Time.Hour, RepasoDiarioDateEdit.Time.Minute, RepasoDiarioDateEdit.Time.Second), eProcessType.ReviewCheckOut);
+                    TaskInfo = new CLS_Task_Info("Repaso diario", new DateTime(2000, 1, 1, RepasoDiarioDateEdit.Time.Hour, RepasoDiarioDateEdit.Time.Minute, RepasoDiarioDateEdit.Time.Second), eProcessType.Repaso_diario);
                     TaskInfo.Key = "7753e986-a80f-4cfb-bbac-32e81e1356d4";
                     TaskInfo.Retries = 3;
                     TaskInfo.RetryTime = 60;
@@ -373,7 +373,7 @@ namespace SATProcessWinForm.Forms.Asistente
 
                 if (CuadreDiarioCheckEdit.Checked)
                 {
-                    TaskInfo = new CLS_Task_Info("Cuadre diario", new DateTime(2000, 1, 1, CuadreDiarioDateEdit.Time.Hour, CuadreDiarioDateEdit.Time.Minute, CuadreDiarioDateEdit.Time.Second), eProcessType.DailyCheckOut);
+                    TaskInfo = new CLS_Task_Info("Cuadre diario", new DateTime(2000, 1, 1, CuadreDiarioDateEdit.Time.Hour, CuadreDiarioDateEdit.Time.Minute, CuadreDiarioDateEdit.Time.Second), eProcessType.Cuadre_diario);
                     TaskInfo.Key = "6e81c2a4-b7af-4e5d-b055-de8f9f4ac8ff";
                     TaskInfo.Retries = 3;
                     TaskInfo.RetryTime = 60;
@@ -382,7 +382,7 @@ namespace SATProcessWinForm.Forms.Asistente
 
                 if (CanceledCheckEdit.Checked)
                 {
-                    TaskInfo = new CLS_Task_Info("Verificacion Cancelados", new DateTime(2000, 1, 1, CanceledDateEdit.Time.Hour, CanceledDateEdit.Time.Minute, CanceledDateEdit.Time.Second), eProcessType.CancelVerification);
+                    TaskInfo = new CLS_Task_Info("Verificacion Cancelados", new DateTime(2000, 1, 1, CanceledDateEdit.Time.Hour, CanceledDateEdit.Time.Minute, CanceledDateEdit.Time.Second), eProcessType.Verificacion_Cancelados);
                     TaskInfo.Key = "c9ec27dc-3a6c-40af-a06f-813041d5fd6c";
                     TaskInfo.Retries = 3;
                     TaskInfo.RetryTime = 60;
@@ -391,7 +391,7 @@ namespace SATProcessWinForm.Forms.Asistente
 
                 if (CuadresCheckEdit.Checked)
                 {
-                    TaskInfo = new CLS_Task_Info("Cuadres Globales", new DateTime(2000, 1, 1, CuadresDateEdit.Time.Hour, CuadresDateEdit.Time.Minute, CuadresDateEdit.Time.Second), eProcessType.GlobalCheckOut);
+                    TaskInfo = new CLS_Task_Info("Cuadres Globales", new DateTime(2000, 1, 1, CuadresDateEdit.Time.Hour, CuadresDateEdit.Time.Minute, CuadresDateEdit.Time.Second), eProcessType.Cuadres_Globales);
                     TaskInfo.Key = "178cb3b0-9b6c-41d0-bd45-da5d8a59c301";
                     TaskInfo.Retries = 3;
                     TaskInfo.RetryTime = 60;
@@ -400,7 +400,7 @@ namespace SATProcessWinForm.Forms.Asistente
 
                 if (MonthlyClosingsCheckEdit.Checked)
                 {
-                    TaskInfo = new CLS_Task_Info("Cierres Mensuales", new DateTime(2000, 1, 1, 0, 0, 0), eProcessType.MonthlyClosings);
+                    TaskInfo = new CLS_Task_Info("Cierres Mensuales", new DateTime(2000, 1, 1, 0, 0, 0), eProcessType.Cierres_Mensuales);
                     TaskInfo.Key = "d900bd82-811d-49dc-8684-5a23b4abcaae";
                     TaskInfo.Retries = 3;
                     TaskInfo.RetryTime = 60;
@@ -410,7 +410,7 @@ namespace SATProcessWinForm.Forms.Asistente
 
                 if (DescargaWSCheckEdit.Checked)
                 {
-                    TaskInfo = new CLS_Task_Info("Parametros descarga WS", new DateTime(2000, 1, 1, DescargaWSDateEdit.Time.Hour, DescargaWSDateEdit.Time.Minute, DescargaWSDateEdit.Time.Second), eProcessType.DownloadWsParameters);
+                    TaskInfo = new CLS_Task_Info("Parametros descarga WS", new DateTime(2000, 1, 1, DescargaWSDateEdit.Time.Hour, DescargaWSDateEdit.Time.Minute, DescargaWSDateEdit.Time.Second), eProcessType.Parametros_descarga_WS);
                     TaskInfo.Key = "8255b18d-66da-40cf-94f2-2e8e6f87539b";
                     TaskInfo.Retries = 3;
                     TaskInfo.RetryTime = 60;

@@ -232,7 +232,7 @@ namespace SATProcessWinForm.Forms.Asistente
                 // The initials saved in the configuration take precedence. When there are none,
                 // the initials of the logged-in user are used. When neither exists, the projects
                 // grid is left without a data source.
-                var userInitials = string.IsNullOrWhiteSpace(ConfigurationInfo.ConsoftUserInitials) ? gUsuario.Iniciales : ConfigurationInfo.ConsoftUserInitials;
+                var userInitials = string.IsNullOrWhiteSpace(ConfigurationInfo.MinetraUserInitials) ? gUsuario.Iniciales : ConfigurationInfo.MinetraUserInitials;
                 if (!string.IsNullOrWhiteSpace(userInitials))
                 {
                     projectPermission = PermissionInstance.GetByUserInitials(userInitials);
@@ -250,30 +250,30 @@ namespace SATProcessWinForm.Forms.Asistente
                     {
                         switch (task.ProcessType)
                         {
-                            case eProcessType.CarryOver:
+                            case eProcessType.Repaso_diario:
                                 RepasoDiarioCheckEdit.Checked = true;
                                 RepasoDiarioDateEdit.EditValue = task.ExecutionTime;
                                 break;
-                            case eProcessType.DailyOutline:
+                            case eProcessType.Cuadre_diario:
                                 CuadreDiarioCheckEdit.Checked = true;
                                 CuadreDiarioDateEdit.EditValue = task.ExecutionTime;
                                 break;
-                            case eProcessType.Canceled:
+                            case eProcessType.Verificacion_Cancelados:
                                 CanceledCheckEdit.Checked = true;
                                 CanceledDateEdit.EditValue = task.ExecutionTime;
                                 break;
-                            case eProcessType.Quadres:
+                            case eProcessType.Cuadres_Globales:
                                 CuadresCheckEdit.Checked = true;
                                 CuadresDateEdit.EditValue = task.ExecutionTime;
                                 break;
-                            case eProcessType.MonthlyClosings:
+                            case eProcessType.Cierres_Mensuales:
                                 MonthlyClosingsCheckEdit.Checked = true;
                                 // The monthly closings task keeps its day in DaysOfMonth. Only the
                                 // first entry is shown, and day 5 is used when the array is empty.
                                 DayVerificationOfMonthlyClosingsSpinEdit.EditValue = task.DaysOfMonth.Length == 0 ? 5 : task.DaysOfMonth[0];
                                 DayVerificationOfMonthlyClosingsDateEdit.EditValue = task.ExecutionTime;
                                 break;
-                            case eProcessType.DescargaWS:
+                            case eProcessType.Parametros_descarga_WS:
                                 DescargaWSCheckEdit.Checked = true;
                                 DescargaWSDateEdit.EditValue = task.ExecutionTime;
                                 break;
@@ -284,8 +284,8 @@ namespace SATProcessWinForm.Forms.Asistente
                     CLS_Configuration_Info defaultConfig = ConfigurationBAL.GetDefaultConfiguration();
                     CLS_Task_Info tareaAsig, tareaDef;
 
-                    tareaAsig = ConfigurationInfo.Tasks.Find(x => x.ProcessType == eProcessType.CarryOver);
-                    tareaDef = defaultConfig.Tasks.Find(x => x.ProcessType == eProcessType.CarryOver);
+                    tareaAsig = ConfigurationInfo.Tasks.Find(x => x.ProcessType == eProcessType.Repaso_diario);
+                    tareaDef = defaultConfig.Tasks.Find(x => x.ProcessType == eProcessType.Repaso_diario);
 
                     // Only the time of day is compared, so a difference in the date part alone
                     // does not change anything.
@@ -295,8 +295,8 @@ namespace SATProcessWinForm.Forms.Asistente
                         RepasoDiarioDateEdit.EditValue = tareaDef.ExecutionTime;
                     }
 
-                    tareaAsig = ConfigurationInfo.Tasks.Find(x => x.ProcessType == eProcessType.DailyOutline);
-                    tareaDef = defaultConfig.Tasks.Find(x => x.ProcessType == eProcessType.DailyOutline);
+                    tareaAsig = ConfigurationInfo.Tasks.Find(x => x.ProcessType == eProcessType.Cuadre_diario);
+                    tareaDef = defaultConfig.Tasks.Find(x => x.ProcessType == eProcessType.Cuadre_diario);
 
                     if (tareaAsig == null || ((tareaAsig != null) && (tareaDef.ExecutionTime.TimeOfDay != tareaAsig.ExecutionTime.TimeOfDay)))
                     {
@@ -304,8 +304,8 @@ namespace SATProcessWinForm.Forms.Asistente
                         CuadreDiarioDateEdit.EditValue = tareaDef.ExecutionTime;
                     }
 
-                    tareaAsig = ConfigurationInfo.Tasks.Find(x => x.ProcessType == eProcessType.DescargaWS);
-                    tareaDef = defaultConfig.Tasks.Find(x => x.ProcessType == eProcessType.DescargaWS);
+                    tareaAsig = ConfigurationInfo.Tasks.Find(x => x.ProcessType == eProcessType.Parametros_descarga_WS);
+                    tareaDef = defaultConfig.Tasks.Find(x => x.ProcessType == eProcessType.Parametros_descarga_WS);
 
                     if (tareaAsig == null || ((tareaAsig != null) && (tareaDef.ExecutionTime.TimeOfDay != tareaAsig.ExecutionTime.TimeOfDay)))
                     {

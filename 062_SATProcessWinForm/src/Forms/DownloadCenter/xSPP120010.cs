@@ -802,9 +802,9 @@ namespace SATProcessWinForm.Forms.DownloadCenter
             // for either download type.
             SchedulingDocumentInfo.Automatic = DownloadTypeComboBoxEdit.Text.Equals("Recurrente");
             SchedulingDocumentInfo.Manual = DownloadTypeComboBoxEdit.Text.Equals("Única");
-            SchedulingDocumentInfo.ExecutionType = DownloadTypeComboBoxEdit.Text.Equals("Recurrente") ? eExecutionType.Recurrent : eExecutionType.OneTime;
+            SchedulingDocumentInfo.ExecutionType = DownloadTypeComboBoxEdit.Text.Equals("Recurrente") ? eExecutionType.RECURRENTE : eExecutionType.UNICA;
             SchedulingDocumentInfo.DocumentKey = DocumentTypeInfo.DocumentKey;
-            SchedulingDocumentInfo.Status = eStatus.Active;
+            SchedulingDocumentInfo.Status = eStatus.TOSTART;
             SchedulingDocumentInfo.Result = string.Empty;
 
             List<object> Projects = CompanyComboBoxEdit.Properties.Items.GetCheckedValues();
@@ -820,7 +820,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                     {
                         CompanyId = ProjectInfo.Id,
                         Company = ProjectInfo.Name,
-                        Status = eStatus.Active
+                        Status = eStatus.TOSTART
                     };
                     CLS_CompaniaBAL CompaniaBAL = new CLS_CompaniaBAL()
                     {
@@ -1229,11 +1229,11 @@ namespace SATProcessWinForm.Forms.DownloadCenter
 
                 // The document and every company are marked in process before saving, so the saved
                 // record already shows the run as started.
-                SchedulingDocumentInfo.Status = eStatus.InProcess;
+                SchedulingDocumentInfo.Status = eStatus.INPROGRESS;
                 foreach (CLS_SchedulingCompanies_Info CompanyInfo in SchedulingDocumentInfo.Companies)
                 {
                     CompanyInfo.StartDate = DateTime.Now;
-                    CompanyInfo.Status = eStatus.InProcess;
+                    CompanyInfo.Status = eStatus.INPROGRESS;
                 }
                 //Guadar solicitud de descarga.
                 int SchedulingDocumentID = StandardSchedulingDocument.SaveSchedulingDocument(SchedulingDocumentInfo);

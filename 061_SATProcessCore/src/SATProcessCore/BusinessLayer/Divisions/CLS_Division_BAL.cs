@@ -143,7 +143,7 @@ namespace SATProcessCore.BusinessLayer.Divisions
 
                 int partsByDate = 2;
 
-                LORVAVEX.EVRERA.Funciones.eSplitDateMode splitDateMode = isTwoDays ? LORVAVEX.EVRERA.Funciones.eSplitDateMode.Day : LORVAVEX.EVRERA.Funciones.eSplitDateMode.Minutes;
+                LORVAVEX.EVRERA.Funciones.eSplitDateMode splitDateMode = isTwoDays ? LORVAVEX.EVRERA.Funciones.eSplitDateMode.Days : LORVAVEX.EVRERA.Funciones.eSplitDateMode.Minutes;
                 var ranges = RecalculateDates(startDate, endDate, partsByDate, splitDateMode);
 
                 foreach (BusinessLayer.WebService.DateRange item in ranges)
@@ -341,7 +341,7 @@ namespace SATProcessCore.BusinessLayer.Divisions
                 cb.ConnectionString = this.ConnectionString;
                 var companiaInfo = cb.GetCompaniaInfo();
                 // Ranges of a day or less are split by minutes, longer ones by days.
-                LORVAVEX.EVRERA.Funciones.eSplitDateMode splitDateMode = (userRequest.FechaFinal - userRequest.FechaInicial).Days <= 1 ? LORVAVEX.EVRERA.Funciones.eSplitDateMode.Minutes : LORVAVEX.EVRERA.Funciones.eSplitDateMode.Day;
+                LORVAVEX.EVRERA.Funciones.eSplitDateMode splitDateMode = (userRequest.FechaFinal - userRequest.FechaInicial).Days <= 1 ? LORVAVEX.EVRERA.Funciones.eSplitDateMode.Minutes : LORVAVEX.EVRERA.Funciones.eSplitDateMode.Days;
                 System.Data.DataTable dr = LORVAVEX.EVRERA.Funciones.SplitDate(userRequest.FechaInicial, userRequest.FechaFinal, divisions, splitDateMode);
 
                 if (dr.Rows.Count == 0)

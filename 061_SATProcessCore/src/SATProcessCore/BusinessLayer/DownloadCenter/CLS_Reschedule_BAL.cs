@@ -303,7 +303,7 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
                             {
                                 bool allRequestsFinished = false;
                                 List<CLS_CuadresDiariosInfo> cuadres = projectSquaringBAL.GetDailySquaringsByDates(discardedSatRequest.FechaInicial, discardedSatRequest.FechaFinal);
-                                if (discardedSatRequest.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.TipoComprobante.Emitidas)
+                                if (discardedSatRequest.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited)
                                 {
                                     // A discarded range counts as covered only when every daily
                                     // reconciliation in it has Estatus 1 or -3 and the

@@ -28,7 +28,7 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
         /// row of the same request and step is updated instead (its attempt count goes up), so a
         /// step that repeats is kept once with its latest message and time.
         /// </summary>
-        public CLS_ScheduledDocumentLog_Info SaveLog(CLS_SolicitudUsuario_Info userRequest, eLogType logType, string step, string message, bool findLast, eLogLevel logLevel = eLogLevel.UserAndSupport)
+        public CLS_ScheduledDocumentLog_Info SaveLog(CLS_SolicitudUsuario_Info userRequest, eLogType logType, string step, string message, bool findLast = false, eLogLevel logLevel = eLogLevel.UserAndSupport)
         {
             if (userRequest == null)
                 throw new ArgumentNullException(nameof(userRequest));

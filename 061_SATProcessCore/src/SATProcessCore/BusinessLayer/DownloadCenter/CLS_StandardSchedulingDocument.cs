@@ -1457,9 +1457,9 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
                     }
                     IPermissions Permissions = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance((CLS_ProjectPermissionFactory_BAL.eSourceData)configurationInfo.SourceData);
                     ProjectPermission permissionInfo = null;
-                    if (!string.IsNullOrWhiteSpace(configurationInfo.ConsoftUserInitials))
+                    if (!string.IsNullOrWhiteSpace(configurationInfo.MinetraUserInitials))
                     {
-                        permissionInfo = Permissions.GetByUserInitials(configurationInfo.ConsoftUserInitials);
+                        permissionInfo = Permissions.GetByUserInitials(configurationInfo.MinetraUserInitials);
                     }
                     StringBuilder companies = new StringBuilder();
                     // This empty table fixes the column schema that the log tables merge into. The

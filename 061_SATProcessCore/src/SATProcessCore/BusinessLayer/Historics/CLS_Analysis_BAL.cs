@@ -42,12 +42,13 @@ namespace SATProcessCore.BusinessLayer.Historics
         }
 
         /// <summary>
-        /// The project's analysis of an execution of the historic process; IsNullObject when the
-        /// project had none.
+        /// The project's analysis of an execution of the historic process, with its months when
+        /// withDetails; IsNullObject when the project had none.
         /// </summary>
-        public CLS_Analysis_Info GetAnalysisByExecutionID(int ExecutionID)
+        public CLS_Analysis_Info GetAnalysisByExecutionID(int ExecutionID, bool withDetails)
         {
-            return WithDetails(CLS_BookTable.ToObject<CLS_Analysis_Info>(Table.SelectFirst("ExecutionID = @ExecutionID", new Hashtable { { "@ExecutionID", ExecutionID } }, "NUM_DOC DESC")));
+            CLS_Analysis_Info analysis = CLS_BookTable.ToObject<CLS_Analysis_Info>(Table.SelectFirst("ExecutionID = @ExecutionID", new Hashtable { { "@ExecutionID", ExecutionID } }, "NUM_DOC DESC"));
+            return withDetails || analysis == null ? WithDetails(analysis) : analysis;
         }
 
         /// <summary>

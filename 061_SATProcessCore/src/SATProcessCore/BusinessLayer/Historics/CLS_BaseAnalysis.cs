@@ -550,7 +550,7 @@ namespace SATProcessCore.BusinessLayer.Historics
                             BillingDate = Convert.ToDateTime(drMissingEmitedUuids["FechaEmision"]),
                             CertificationDate = Convert.ToDateTime(drMissingEmitedUuids["FechaCertificacionSAT"]),
                             Total = Convert.ToDouble(drMissingEmitedUuids["Monto"]),
-                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Cancelled,
+                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Canceled,
                             InvoiceOrigin = efectoComprobante.Equals("N") ? "Recibos de Nómina" : "Clientes",
                             InvoiceType = InvoiceType.Emited
                         };
@@ -582,7 +582,7 @@ namespace SATProcessCore.BusinessLayer.Historics
                             BillingDate = Convert.ToDateTime(drMissingReceivedUuids["FechaEmision"]),
                             CertificationDate = Convert.ToDateTime(drMissingReceivedUuids["FechaCertificacionSAT"]),
                             Total = Convert.ToDouble(drMissingReceivedUuids["Monto"]),
-                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Cancelled,
+                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Canceled,
                             InvoiceOrigin = "Proveedores",
                             InvoiceType = InvoiceType.Received
                         };

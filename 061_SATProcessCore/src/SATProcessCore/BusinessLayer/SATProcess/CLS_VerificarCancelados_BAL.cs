@@ -161,7 +161,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
 
             try
             {
-                Funciones.eSplitDateMode splitMode = Funciones.eSplitDateMode.INITIAL_SPECIFIC_1YEAR_SPECIFIC_FINISH_TODAY;
+                Funciones.eSplitDateMode splitMode = Funciones.eSplitDateMode.Months;
                 DateTime currentDate = DateTime.Now;
                 // The window starts on January 1 of the current year; from January to April it
                 // starts a year earlier. Example: run on 2024-03-10 gives 2023-01-01 to now, run
@@ -178,8 +178,8 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                 for (int i = spliter.Rows.Count - 1; i >= 0; i--)
                 {
                     DataRow dr = spliter.Rows[i];
-                    DateTime start_date = Convert.ToDateTime(dr["StartDate"]);
-                    DateTime end_date = Convert.ToDateTime(dr["EndDate"]);
+                    DateTime start_date = Convert.ToDateTime(dr["cut_ini"]);
+                    DateTime end_date = Convert.ToDateTime(dr["cut_fin"]);
 
                     // Each direction has its own try/catch, so a failure in emitted invoices is
                     // logged and the received check for the same chunk still runs.
@@ -235,7 +235,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                 callBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "CONTROLS", BoolValue = false });
                 callBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWLOADING", MssgGral = "Verificando Cancelados", MssgDet = "Iniciando proceso" });
 
-                Funciones.eSplitDateMode splitMode = Funciones.eSplitDateMode.INITIAL_SPECIFIC_1YEAR_SPECIFIC_FINISH_TODAY;
+                Funciones.eSplitDateMode splitMode = Funciones.eSplitDateMode.Months;
                 // The split is computed once and reused for every project, so all projects cover
                 // the same date chunks.
                 DataTable spliter = Funciones.SplitDate(start_date, end_date, 100, splitMode);
@@ -246,8 +246,8 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                     for (int i = spliter.Rows.Count - 1; i >= 0; i--)
                     {
                         DataRow dr = spliter.Rows[i];
-                        DateTime startDate2 = Convert.ToDateTime(dr["StartDate"]);
-                        DateTime endDate2 = Convert.ToDateTime(dr["EndDate"]);
+                        DateTime startDate2 = Convert.ToDateTime(dr["cut_ini"]);
+                        DateTime endDate2 = Convert.ToDateTime(dr["cut_fin"]);
 
                         // A failing chunk or direction is logged and the loop goes on. Only errors
                         // outside these blocks produce the ERROR event.

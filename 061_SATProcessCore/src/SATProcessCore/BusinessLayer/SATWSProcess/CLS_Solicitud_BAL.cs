@@ -1357,7 +1357,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             try
             {
                 //Preguntar si el usuario quiere que se agrupen los rangos de fecha, por ahora se agruparan.
-                DataTable _DtRangos = LORVAVEX.EVRERA.Funciones.SplitDate(solicitudInfo.FechaInicial, solicitudInfo.FechaFinal, 2, LORVAVEX.EVRERA.Funciones.eSplitDateMode.Mode02);
+                DataTable _DtRangos = LORVAVEX.EVRERA.Funciones.SplitDate(solicitudInfo.FechaInicial, solicitudInfo.FechaFinal, 2, LORVAVEX.EVRERA.Funciones.eSplitDateMode.Auto);
 
                 CLS_SolicitudInfo SolicitudSAT = solicitudInfo.Clone() as CLS_SolicitudInfo;
                 DateTime Fecha = DateTime.Now;
@@ -1986,7 +1986,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 CLS_StartProcess_Info StartInfo = NotificationsBAL.StartProcess();
                 CLS_ResultadoProceso_Info ResultInfo = new CLS_ResultadoProceso_Info("SATPROCESS_RESOURCES_VERIFICATION");
 
-                string userLevel = solicitudSAT.InvoiceType == CLS_SolicitudSAT_Info.Tipo_Comprobante.Emitidos ? "Emitidos" : "Recibidos";
+                string userLevel = solicitudSAT.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited ? "Emitidos" : "Recibidos";
 
                 StringBuilder _Description = new StringBuilder();
                 _Description.AppendLine("La solicitud de " + solicitudSAT.TipoSolicitud + " con el ID: " + solicitudSAT.IdSolicitud + " de " + userLevel + " en [" + CompanyName + "]");

@@ -1032,7 +1032,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     FechaFinal = endDate,
                     IdInterno = Guid.NewGuid().ToString(),
                     TipoSolicitud = CLS_SolicitudUsuario_Info.Tipo_Solicitud.CFDI.ToString(),
-                    TipoComprobante = (CLS_SolicitudUsuario_Info.Tipo_Comprobante)(invoiceType == SolicitudSAT.InvoiceType.Emitted ? 0 : 1),
+                    TipoComprobante = (CLS_SolicitudUsuario_Info.Tipo_Comprobante)(invoiceType == SolicitudSAT.InvoiceType.Emited ? 0 : 1),
                     ModoEnvio = CLS_SolicitudUsuario_Info.Modo_Envio.AuditaNetService,
                     EstatusSolicitud = CLS_SolicitudUsuario_Info.Estatus_Solicitud.EnEspera,
                     Metadatos = true,
@@ -2151,7 +2151,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     else
                     {
                         //Se subdivide a la fecha de 1 día o 1 sola fecha
-                        Funciones.eSplitDateMode mode = isDaily ? Funciones.eSplitDateMode.Seconds : Funciones.eSplitDateMode.Day;
+                        Funciones.eSplitDateMode mode = isDaily ? Funciones.eSplitDateMode.Seconds : Funciones.eSplitDateMode.Days;
                         // A single day is split by seconds into totalDaily / 200,000 pieces,
                         // truncated. 450,000 invoices gives 2 pieces, and nothing checks that each
                         // piece falls under the limit. A longer range is split by day into 2

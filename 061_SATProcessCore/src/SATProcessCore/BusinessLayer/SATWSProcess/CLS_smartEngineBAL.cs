@@ -1147,7 +1147,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                             if (incidence.BillingDate >= solicitudInfoSAT.FechaInicial &&
                                 incidence.BillingDate <= solicitudInfoSAT.FechaFinal &&
                                 incidence.InvoiceType == solicitudInfoSAT.InvoiceType &&
-                                incidence.InvoiceStatus == InvoiceStatus.Cancelled)
+                                incidence.InvoiceStatus == InvoiceStatus.Canceled)
                             {
                                 incidence.Incorporated = true;
                                 incidence.ImportationMessage = string.Empty;

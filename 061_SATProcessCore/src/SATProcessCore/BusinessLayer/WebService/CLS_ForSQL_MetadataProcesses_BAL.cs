@@ -422,8 +422,8 @@ namespace SATProcessCore.BusinessLayer.WebService
                     FechaInicial = userRequest.FechaInicial,
                     FechaFinal = userRequest.FechaFinal,
                     RFCSolicitante = companyRfc,
-                    RFCEmisor = userRequest.TipoComprobante == TipoComprobante.Emitido ? companyRfc : "",
-                    RFCReceptor = userRequest.TipoComprobante == TipoComprobante.Emitido ? "" : companyRfc,
+                    RFCEmisor = userRequest.TipoComprobante == LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? companyRfc : "",
+                    RFCReceptor = userRequest.TipoComprobante == LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? "" : companyRfc,
                     TipoSolicitud = "Metadatos",
                     ProjectId = userRequest.IdProject,
                     ByWebScraping = userRequest.ByWebScraping
@@ -470,7 +470,7 @@ namespace SATProcessCore.BusinessLayer.WebService
                     var customers = CustomersService.find();
                     var customer = customers?.Find(x => x.ProjectId == satRequest.ProjectId);
                     double? average = 0;
-                    if (satRequest.InvoiceType == TipoComprobante.Emitido)
+                    if (satRequest.InvoiceType == SolicitudSAT.InvoiceType.Emited)
                     {
                         average = (customer?.TipoPromedio).Value == 1
                             ? customer?.PromedioCalculadoEmitido
@@ -492,7 +492,7 @@ namespace SATProcessCore.BusinessLayer.WebService
 
                 //metodo para obtener los rangos de fecha del dia original entre el divisor calculado.
                 var dates = LORVAVEX.EVRERA.Funciones.SplitDate(satRequest.FechaInicial, satRequest.FechaFinal,
-                    numberOfDivisions, LORVAVEX.EVRERA.Funciones.eSplitDateMode.Time);
+                    numberOfDivisions, LORVAVEX.EVRERA.Funciones.eSplitDateMode.Seconds);
                 // Column 0 of each row holds the start of the range and column 1 holds the end.
                 for (var i = 0; i < dates.Rows.Count; i++)
                 {

@@ -689,7 +689,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 lock (LockObject) {
 
                     // Releasing a request sets its priority to 0 and then shifts every request in
-                    // Procesando or Procesando2 down by one. For example, priorities 3, 4 and 5
+                    // EsperaDescarga or EsperaRecuperacion down by one. For example, priorities 3, 4 and 5
                     // become 2, 3 and 4.
                     SqlHelper.ExecuteNonQuery(string.Empty
                         + string.Format("BEGIN TRY {0}", "\n")
@@ -697,7 +697,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         + string.Format("      UPDATE {0} SET {1}=0 WHERE NUM_DOC={2} {3}",
                         HeaderTableName, "PrioridadEnCola", Num_Doc, "\n")
                         + string.Format("      UPDATE {0} SET {1}={1}-1 WHERE {2} = {3} OR {2} = {4} {5}",
-                        HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)SolicitudSAT.Status.Procesando, (int)SolicitudSAT.Status.Procesando2, "\n")
+                        HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)SolicitudSAT.Status.EsperaDescarga, (int)SolicitudSAT.Status.EsperaRecuperacion, "\n")
                         + string.Format("  COMMIT TRANSACTION {0}", "\n")
                         + string.Format("END TRY {0}", "\n")
                         + string.Format("BEGIN CATCH {0}", "\n")
@@ -728,10 +728,10 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     string strFilterEstaus = string.Empty;
                     // Only requests already sent, received, downloaded or finished count as
                     // existing. Requests in error or waiting states do not block a new one.
-                    strFilterEstaus += string.Format(" AND ({0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Enviada);
-                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Descargado);
-                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Recibida);
-                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.DescargadoCompletado);
+                    strFilterEstaus += string.Format(" AND ({0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Terminada);
+                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Importada);
+                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Aceptada);
+                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Recuperada);
                     strFilterEstaus += string.Format(" OR {0} = {1})", "EstatusAuditaNET", (int)SolicitudSAT.Status.Finalizado);
 
                     // Empty RFCs, an empty TipoSolicitud, an empty RFCSolicitante or an empty

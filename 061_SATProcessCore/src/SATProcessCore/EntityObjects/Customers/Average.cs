@@ -1,4 +1,3 @@
-using SATProcessCore.EntityObjects.Interfaces;
 
 namespace SATProcessCore.EntityObjects.Customers
 {

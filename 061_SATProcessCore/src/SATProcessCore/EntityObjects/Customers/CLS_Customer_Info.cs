@@ -1,4 +1,3 @@
-using SATProcessCore.EntityObjects.Interfaces;
 using System;
 
 namespace SATProcessCore.EntityObjects.Customers

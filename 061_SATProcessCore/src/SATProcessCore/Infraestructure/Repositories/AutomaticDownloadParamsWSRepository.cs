@@ -1,7 +1,6 @@
 using System;
 using System.ServiceModel;
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
-using SATProcessCore.Infraestructure.Database.MinetraDB;
 using SATProcessCore.Infraestructure.WebServices.Consumer;
 using SATProcessCore.Shared.Errors;
 using SATProcessCore.SATProcessWS;

@@ -7,7 +7,6 @@ using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.Exceptions.Errors;
 using SATProcessCore.Global;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
-using SATProcessCore.Infraestructure.Database.ConsoftDBProjects.Interfaces;
 using SATProcessCore.Infraestructure.Logger;
 using SATProcessCore.Shared.Errors;
 using System;

@@ -14,7 +14,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using SATProcessCore;
 using SATProcessCore.BusinessLayer.SATWSProcess;
 using SATProcessCore.EntityObjects.SATWSProcess;
-using static Connector.SATCore.Workers.DownloaderWorker;
 using System.IO;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BackgroundTask;
@@ -155,7 +154,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                             iSeconds = 60;
                             break;
                     }
-                    Global.Funciones.Log($"Importación de metadatos en espera {iSeconds} segundos...",$"DescargarMetadatos_{ProjectId}");
+                    SATProcessCore.Global.Funciones.Log($"Importación de metadatos en espera {iSeconds} segundos...",$"DescargarMetadatos_{ProjectId}");
                     System.Threading.Thread.Sleep(iSeconds*1000);
                 }
                 // Reached only when all thirteen waits ran out and the lock is still present.
@@ -204,7 +203,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         // import still counts as finished and the lock is released.
                         if (!string.IsNullOrEmpty(dtres.Rows[0]["ERRORMESSAGE"].ToString()))
                         {
-                            Global.Funciones.Log($"SP_BulkInsertToTables: {dtres.Rows[0]["ERRORMESSAGE"]}", $"DescargarMetadatos_{ProjectId}");
+                            SATProcessCore.Global.Funciones.Log($"SP_BulkInsertToTables: {dtres.Rows[0]["ERRORMESSAGE"]}", $"DescargarMetadatos_{ProjectId}");
                         }
                     }
                 }
@@ -227,7 +226,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 {
                     File.Delete(sLockFile);
                 }
-                Global.Funciones.Log($"ERROR: {ex.Message}",$"DescargarMetadatos_{ProjectId}");
+                SATProcessCore.Global.Funciones.Log($"ERROR: {ex.Message}",$"DescargarMetadatos_{ProjectId}");
                 // The message is logged under the project's log name before it is rethrown with a
                 // method prefix.
                 throw new Exception("ImportMetadata: " + ex.Message);
@@ -596,7 +595,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         }
         public DataTable GetCanceled(DateTime initialDate, DateTime finalDate, SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType invoice, string rfc)
         {
-            if (invoice == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Eissued)
+            if (invoice == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited)
             {
                 return MetadatosSATDAL.GetCanceledEmited(initialDate, finalDate, rfc);
             }
@@ -846,7 +845,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         }
         public List<string> GetCanceledOnDb(DateTime startDate, DateTime endDate, SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType invoiceType, string companyRfc)
         {
-            if (invoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Eissued)
+            if (invoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited)
             {
                 return MetadatosSATDAL.GetCanceledEmitedOnDb(startDate, endDate, companyRfc);
             }

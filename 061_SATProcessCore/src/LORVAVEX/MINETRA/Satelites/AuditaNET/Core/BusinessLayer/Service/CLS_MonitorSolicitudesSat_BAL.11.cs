@@ -5,7 +5,6 @@ using ReaderCFDI;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using static LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.GLOBAL.MODELINTERFACES;
 using SATDownloaderCore;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.MissingInvoices;
@@ -30,7 +29,6 @@ using System.Web;
 using System.Web.Services.Protocols;
 using System.Windows.Forms;
 using System.Xml.XPath;
-using Flags = LORVAVEX.EVRERA.GLOBAL.Flags;
 using Task = System.Threading.Tasks.Task;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
@@ -157,7 +155,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         var bal = new SATProcessCore.BusinessLayer.WebScraping.CLS_PhpWebScraping_BAL(projectSettings.ProjectId, projectSettings.EbookConnectionString,"");
                         var missingUUIDs = new List<string>();
                         missingInvoices.ForEach(x => missingUUIDs.Add(x.UUID));
-                        var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.ISSUED : SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.RECEIVED;
+                        var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited : SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Received;
                         bal.DownloadAndImportXmlByUUIDs(missingUUIDs, userRequest.FechaInicial, userRequest.FechaFinal, invoiceType, false);
 
                         // These fields are set only after the download and import call returns. If
@@ -280,7 +278,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 // The company is matched by CompanyId equal to the project id, not by position.
                 var companyRfc = scheduledDocument.Companies.Find(x => x.CompanyId == projectSettings.ProjectId).Rfc;
-                var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.SATProcess.eInvoiceType.ISSUED : SATProcessCore.EntityObjects.SATProcess.eInvoiceType.RECEIVED;
+                var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.SATProcess.eInvoiceType.Emitidos : SATProcessCore.EntityObjects.SATProcess.eInvoiceType.Recibidos;
                 var squaringBal = new SATProcessCore.BusinessLayer.SATProcess.CLS_CuadresDiariosBAL(projectSettings.EbookConnectionString);
                 var invoiceDifferencesBal = new SATProcessCore.BusinessLayer.SATProcess.CLS_CFDIsFaltantesBAL(projectSettings.EbookConnectionString);
 

@@ -20,7 +20,6 @@ using System.Threading;
 using System.Threading.Tasks;
 using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudUsuario_Info;
 using static SATProcessCore.Global.Funciones;
-using static SATProcessCore.Global.Utilidades;
 
 #endregion Librerias
 

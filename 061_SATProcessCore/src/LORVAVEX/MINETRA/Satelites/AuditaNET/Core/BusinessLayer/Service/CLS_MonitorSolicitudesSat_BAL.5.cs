@@ -41,6 +41,7 @@ using static LORVAVEX.MINETRA.CoreFoundation.Core.BusinessLayer.CLS_HelperDB_Fil
 using static LORVAVEX.MINETRA.CoreFoundation.Core.EntityObjects.GLOBAL;
 using static LORVAVEX.MINETRA.CoreFoundation.Core.EntityObjects.GLOBAL.Enumerations.eDocumentos;
 using static ServerZeroCore.Global.Enumeradores;
+using ePeriodicidad = ServerZeroCore.Global.Enumeradores.ePeriodicidad;
 
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service

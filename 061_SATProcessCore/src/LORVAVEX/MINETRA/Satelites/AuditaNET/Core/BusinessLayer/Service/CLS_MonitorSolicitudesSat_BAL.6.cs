@@ -8,6 +8,7 @@ using System.ServiceModel;
 using System.Threading;
 using System.Timers;
 
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
@@ -227,12 +228,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 // This is reached when some company still needs work. The document stays
                 // INPROGRESS while user requests exist for it, and otherwise drops back to
-                // PENDING, so a document that generated no requests can be picked up again.
+                // TOSTART, so a document that generated no requests can be picked up again.
                 if (SchedulingDocument.Status != eStatus.FINISHED)
                 {
                     CLS_SolicitudUsuario_BAL userRequestBal = new CLS_SolicitudUsuario_BAL();
                     List<CLS_SolicitudUsuario_Info> usrReqInfoList = userRequestBal.GetUserRequestsBySheduledDocument(SchedulingDocument.Id);
-                    SchedulingDocument.Status = usrReqInfoList.Any() ? eStatus.INPROGRESS : eStatus.PENDING;
+                    SchedulingDocument.Status = usrReqInfoList.Any() ? eStatus.INPROGRESS : eStatus.TOSTART;
                 }
 
                 StandardSchedulingDocumentBal.SaveSchedulingDocument(SchedulingDocument);
@@ -252,9 +253,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             CLS_Notifications_BAL notBal = null;
             CLS_StartProcess_Info start = null;
             CLS_ResultadoProceso_Info resultado = null;
-            // Notifications and the result summary exist only for PROGRAMADO runs. For other
+            // Notifications and the result summary exist only for RECURRENTE runs. For other
             // execution types, resultado stays null and every use below is guarded.
-            if (SchedulingDocument.ExecutionType == eExecutionType.PROGRAMADO)
+            if (SchedulingDocument.ExecutionType == eExecutionType.RECURRENTE)
             {
                 notBal = new CLS_Notifications_BAL();
                 start = notBal.StartProcess();
@@ -367,7 +368,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // With no failures the result is "Ok". Otherwise the text is the same count
                 // message whether or not a summary object exists.
                 SchedulingDocument.Result = nerrors > 0 ? resultado != null ? resultado.Description : $"Se encontraron {nerrors} descarga(s) fallida(s)." : "Ok";
-                SchedulingDocument.Status = nerrors > 0 ? eStatus.FINISHED_ERRORS : eStatus.FINISHED;
+                SchedulingDocument.Status = nerrors > 0 ? eStatus.DOWNLOAD_ERROR : eStatus.FINISHED;
                 StandardSchedulingDocumentBal.SchedulingDocument.UpdateStatus(SchedulingDocument.Id, SchedulingDocument.Status);
 
                 return;

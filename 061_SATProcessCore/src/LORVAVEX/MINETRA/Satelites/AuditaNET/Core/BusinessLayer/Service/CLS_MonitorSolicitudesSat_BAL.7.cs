@@ -15,7 +15,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
     {
         #region Miembros
         #region Metodos
-        private void VerificateUserRequestsAndSatRequestsStatus(ProjectSettings project, bool verifyComplete)
+        private void VerificateUserRequestsAndSatRequestsStatus(ProjectSettings project, bool verifyComplete = false)
         {
             /*CentralSolicitudes*/
             List<CLS_SolicitudUsuario_Info> centralUserRequest = project.CentralSolicitudUsuario_BAL.GetAllUserRequestWithoutCompleted(project.ProjectId);

@@ -450,7 +450,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // Reset per item so an earlier request's count never leaks into this one; the -1
                 // start value is never read after the loop.
                 missingUUIDs = 0;
-                if (item.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emitidas)
+                if (item.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited)
                 {
                     missingUUIDs = metadatosBAL.GetMissingEmitedUUIDs(item.FechaInicial, item.FechaFinal, item.RFCSolicitante).Rows.Count;
                 }

@@ -7,6 +7,7 @@ using LORVAVEX.EVRERA;
 using System.Diagnostics;
 using System.Xml.Serialization;
 using SATProcessCore.Global;
+using Funciones = SATProcessCore.Global.Funciones;
 using SATProcessCore.BusinessLayer.Configuration.Historics;
 using SATProcessCore.EntityObjects.Configuration.Historics;
 using SATProcessCore.BusinessLayer.SystemResources;
@@ -109,8 +110,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         bool EverythingIsOK;
 
         public string pathinstaltionService { get; set; }
-
-        CLS_CustomVerifyResources Verify;
 
         public CLS_Initializer_BAL Initializer { get; set; }
 

@@ -45,7 +45,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         public void Connect()
         {
             client.ClientInfo.Alias = Alias;
-            client.Connect(HostName, Port, timeout: 1000);
+            client.Connect(HostName, Port, 1000);
         }
 
         /// <summary>

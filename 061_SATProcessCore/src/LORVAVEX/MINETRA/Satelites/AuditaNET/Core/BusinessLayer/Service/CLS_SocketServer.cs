@@ -247,7 +247,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     }
 
                     CLS_ServerZeroClient.MessageType MsgType = new CLS_ServerZeroClient.MessageType();
-                    MsgType.Type = CLS_ServerZeroClient.eMessageType.Request;
+                    MsgType.Type = CLS_ServerZeroClient.eMessageType.REQUEST;
                    
                    
                     MsgType.Data = CLS_Json.SerializeObject(request);
@@ -437,17 +437,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 switch (MsgType.Type)
                 {
-                    case CLS_ServerZeroClient.eMessageType.Register:
+                    case CLS_ServerZeroClient.eMessageType.REGISTER_APPLICATION:
                         {
                             this.RegisterApplication(sender, MsgType.Data);
                         }
                         break;
-                    case CLS_ServerZeroClient.eMessageType.Request:
+                    case CLS_ServerZeroClient.eMessageType.REQUEST:
                         {
                             this.ClientRequest(sender, MsgType.Data);
                         }
                         break;
-                    case CLS_ServerZeroClient.eMessageType.Response:
+                    case CLS_ServerZeroClient.eMessageType.RESPONSE:
                         {
                             this.ClientResponse(sender, MsgType.Data);
                         }

@@ -283,6 +283,24 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         }
 
         /// <summary>
+        /// Connection string of the project's eBook database, from its row in the corporate
+        /// database (DBPROJECTS).
+        /// </summary>
+        public String getConnectionMinetraCorp(Int32 projectID) {
+            try {
+                var cmd = string.Format("SELECT * FROM DBPROJECTS WHERE PROJECTID={0}", projectID);
+                var table = SqlHelper.ExecuteDatatable(cmd, LORVAVEX.EVRERA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString, 999);
+
+                var bl = new LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project();
+                var projectInfo = bl.GetEntityObjectDecrypt(table.Rows[0]);
+                return SqlHelper.BuildSQLConnectionString(projectInfo.EbookServer, projectInfo.EbookUser, projectInfo.EbookPassword, projectInfo.EbookDatabase);
+            }
+            catch (Exception ex) {
+                throw new Exception("getConnectionMinetraCorp: " + ex.Message);
+            }
+        }
+
+        /// <summary>
         /// Returns records with Estatus 0 that the given RFC issued in the range, with both ends
         /// included. The RFC is trimmed before the comparison. rfc must not be null.
         /// </summary>
