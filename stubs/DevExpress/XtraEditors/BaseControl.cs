@@ -58,6 +58,9 @@ namespace DevExpress.XtraEditors
 
         public IStyleController StyleController { get; set; }
 
+        /// <summary>The bar manager or ribbon whose look the editor's menus take.</summary>
+        public object MenuManager { get; set; }
+
         public bool ShowToolTips { get; set; } = true;
 
         public string ToolTip
@@ -72,5 +75,18 @@ namespace DevExpress.XtraEditors
         }
 
         public Controls.BorderStyles BorderStyle { get; set; }
+
+        SuperToolTip superTip;
+
+        /// <summary>A tooltip of several lines, shown as its text.</summary>
+        public SuperToolTip SuperTip
+        {
+            get { return superTip; }
+            set { superTip = value; ToolTip = value == null ? null : value.ToString(); }
+        }
+
+
+        public ToolTipController ToolTipController { get; set; }
+
     }
 }

@@ -33,6 +33,7 @@ namespace DevExpress.XtraGrid.Columns
         public string FieldName { get { return fieldName; } set { fieldName = value ?? ""; Changed(); } }
         public string Caption { get { return string.IsNullOrEmpty(caption) ? fieldName : caption; } set { caption = value; Changed(); } }
         public string CustomizationCaption { get; set; }
+        public string ToolTip { get; set; }
         public object Tag { get; set; }
 
         /// <summary>A visible column has a VisibleIndex of 0 or more.</summary>
@@ -63,11 +64,49 @@ namespace DevExpress.XtraGrid.Columns
         public AppearanceObject AppearanceHeader { get { return appearanceHeader; } }
         public FormatInfo DisplayFormat { get { return displayFormat; } }
         public OptionsColumn OptionsColumn { get { return optionsColumn; } }
+        public Data.UnboundColumnType UnboundType { get; set; }
+        public FixedStyle Fixed { get; set; }
+        public GridColumnSummaryItemCollection Summary { get; } = new GridColumnSummaryItemCollection();
+
+        /// <summary>The first of Summary (made empty when there is none).</summary>
+        public GridColumnSummaryItem SummaryItem
+        {
+            get
+            {
+                foreach (var s in Summary) { var c = s as GridColumnSummaryItem; if (c != null) return c; }
+                var item = new GridColumnSummaryItem { FieldName = fieldName };
+                Summary.Add(item);
+                return item;
+            }
+        }
+        public string UnboundExpression { get; set; }
+
+        /// <summary>Whether the column's values come from CustomUnboundColumnData rather than the data source.</summary>
+        internal bool Unbound { get { return UnboundType != Data.UnboundColumnType.Bound; } }
+
         public int AbsoluteIndex { get { return View == null ? -1 : View.Columns.IndexOf(this); } }
 
         /// <summary>Sizes the column to its caption and the text of its cells.</summary>
         public void BestFit() { var g = View as Views.Grid.GridView; if (g != null) g.BestFitColumn(this); }
 
         public override string ToString() { return Caption; }
+
+        public OptionsColumnFilter OptionsFilter { get; } = new OptionsColumnFilter();
+
+        DevExpress.Data.ColumnSortOrder sortOrder;
+
+        /// <summary>Sorts the view's rows by this column alone (None removes the sort).</summary>
+        public DevExpress.Data.ColumnSortOrder SortOrder
+        {
+            get { return sortOrder; }
+            set
+            {
+                sortOrder = value;
+                var g = View as Views.Grid.GridView;
+                if (g == null) return;
+                g.SortInfo.ClearAndAddRange(value == DevExpress.Data.ColumnSortOrder.None ? new GridColumnSortInfo[0] : new[] { new GridColumnSortInfo(this, value) });
+            }
+        }
+
     }
 }

@@ -62,6 +62,7 @@ namespace DevExpress.XtraGrid.Views.Base
             }
             finally { binding = false; }
             BuildColumns();
+            grid.ShowParts();
         }
 
         /// <summary>Whether a grid with no columns makes them from the data's fields.</summary>
@@ -83,6 +84,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 ConfigureTable(table);
             }
             finally { table.ResumeLayout(); }
+            Layout?.Invoke(this, EventArgs.Empty);
         }
 
         DataGridViewColumn MakeColumn(GridColumn c)
@@ -91,12 +93,15 @@ namespace DevExpress.XtraGrid.Views.Base
             var check = c.ColumnEdit as RepositoryItemCheckEdit;
             if (check != null)
                 col = new DataGridViewCheckBoxColumn { TrueValue = check.ValueChecked, FalseValue = check.ValueUnchecked };
+            else if (c.ColumnEdit is RepositoryItemPictureEdit)
+                col = new DataGridViewImageColumn { ImageLayout = DataGridViewImageCellLayout.Zoom };
             else if (IsBoolean(c.FieldName) && c.ColumnEdit == null)
                 col = new DataGridViewCheckBoxColumn();
             else
                 col = new DataGridViewTextBoxColumn();
-            col.DataPropertyName = c.FieldName;
+            col.DataPropertyName = c.Unbound ? "" : c.FieldName;
             col.HeaderText = c.Caption;
+            col.ToolTipText = c.ToolTip;
             col.Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name;
             col.Width = Math.Max(5, c.Width);
             col.FillWeight = Math.Max(1, c.Width);
@@ -178,10 +183,39 @@ namespace DevExpress.XtraGrid.Views.Base
             return c != null ? c.FieldName : Convert.ToString(column);
         }
 
-        public object GetRowCellValue(int rowHandle, GridColumn column) { return GetRowCellValue(rowHandle, column == null ? null : column.FieldName); }
+        readonly Dictionary<object, Dictionary<GridColumn, object>> unboundValues = new Dictionary<object, Dictionary<GridColumn, object>>();
+
+        public object GetRowCellValue(int rowHandle, GridColumn column)
+        {
+            if (column == null || !column.Unbound) return GetRowCellValue(rowHandle, column == null ? null : column.FieldName);
+            object row = GetRow(rowHandle);
+            if (row == null) return null;
+            Dictionary<GridColumn, object> kept;
+            object value = null;
+            if (unboundValues.TryGetValue(row, out kept)) kept.TryGetValue(column, out value);
+            if (CustomUnboundColumnData != null)
+            {
+                var e = new CustomColumnDataEventArgs(column, GetDataSourceRowIndex(rowHandle), row, value, true);
+                CustomUnboundColumnData(this, e);
+                value = e.Value;
+            }
+            return value;
+        }
+
+        void SetUnbound(int rowHandle, GridColumn column, object value)
+        {
+            object row = GetRow(rowHandle);
+            if (row == null) return;
+            Dictionary<GridColumn, object> kept;
+            if (!unboundValues.TryGetValue(row, out kept)) unboundValues[row] = kept = new Dictionary<GridColumn, object>();
+            kept[column] = value;
+            CustomUnboundColumnData?.Invoke(this, new CustomColumnDataEventArgs(column, GetDataSourceRowIndex(rowHandle), row, value, false));
+        }
 
         public object GetRowCellValue(int rowHandle, string fieldName)
         {
+            var c = columns.ColumnByFieldName(fieldName);
+            if (c != null && c.Unbound) return GetRowCellValue(rowHandle, c);
             object row = GetRow(rowHandle);
             return row == null ? null : ListSource.Field(row, fieldName);
         }
@@ -196,13 +230,20 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             var c = columns.ColumnByFieldName(fieldName);
             return c == null ? Convert.ToString(GetRowCellValue(rowHandle, fieldName)) : GetRowCellDisplayText(rowHandle, c);
+
         }
 
         internal string DisplayTextOf(int rowHandle, GridColumn column, object value)
         {
             string text;
             var look = column.ColumnEdit as RepositoryItemLookUpEditBase;
-            if (look != null)
+            var images = column.ColumnEdit as RepositoryItemImageComboBox;
+            if (images != null)
+            {
+                var item = images.Items.GetItem(value);
+                text = item == null ? "" : item.Description;
+            }
+            else if (look != null)
             {
                 object row = look.GetDataSourceRowByKeyValue(value);
                 text = row == null ? "" : look.DisplayOf(row);
@@ -221,7 +262,18 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public string GetFocusedRowCellDisplayText(string fieldName) { return GetRowCellDisplayText(FocusedRowHandle, fieldName); }
 
-        public void SetRowCellValue(int rowHandle, GridColumn column, object value) { SetRowCellValue(rowHandle, column == null ? null : column.FieldName, value); }
+        public void SetRowCellValue(int rowHandle, GridColumn column, object value)
+        {
+            if (column != null && column.Unbound)
+            {
+                SetUnbound(Resolve(rowHandle), column, value);
+                int h = Resolve(rowHandle);
+                if (Table != null && h >= 0 && h < Table.RowCount) Table.InvalidateRow(h);
+                CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(h, column, value));
+                return;
+            }
+            SetRowCellValue(rowHandle, column == null ? null : column.FieldName, value);
+        }
 
         public void SetRowCellValue(int rowHandle, string fieldName, object value)
         {
@@ -329,7 +381,7 @@ namespace DevExpress.XtraGrid.Views.Base
             int prev = lastFocused;
             lastFocused = now;
             FocusedRowChanged?.Invoke(this, new FocusedRowChangedEventArgs(prev, now));
-            FocusedRowObjectChanged?.Invoke(this, EventArgs.Empty);
+            FocusedRowObjectChanged?.Invoke(this, new FocusedRowObjectChangedEventArgs(now, GetRow(now)));
         }
 
         public int[] GetSelectedRows()
@@ -423,6 +475,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             source.ResetBindings(false);
             if (Table != null) Table.Invalidate();
+            if (GridControl != null) GridControl.ShowParts();
         }
 
         public void RefreshRow(int rowHandle)
@@ -448,10 +501,52 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public void ClearColumnsFilter() { ActiveFilterString = ""; }
 
+        /// <summary>Hides the rows that CustomRowFilter handlers reject.</summary>
+        internal void ApplyRowFilter()
+        {
+            var t = Table;
+            if (t == null || CustomRowFilter == null) return;
+            var cm = t.BindingContext[t.DataSource] as CurrencyManager;
+            if (cm != null) cm.SuspendBinding();
+            for (int i = 0; i < t.RowCount && i < source.Count; i++)
+            {
+                var e = new RowFilterEventArgs(GetDataSourceRowIndex(i), true);
+                CustomRowFilter(this, e);
+                if (e.Handled && t.Rows[i].Visible != e.Visible) t.Rows[i].Visible = e.Visible;
+            }
+            if (cm != null) cm.ResumeBinding();
+        }
+
+        public event Data.SelectionChangedEventHandler SelectionChanged;
+
+        List<int> lastSelection = new List<int>();
+
+        /// <summary>Raises SelectionChanged once for each row that entered or left the selection.</summary>
+        internal void OnSelectionChanged()
+        {
+            var now = new List<int>(GetSelectedRows());
+            var before = lastSelection;
+            lastSelection = now;
+            if (SelectionChanged == null) return;
+            foreach (int r in now)
+                if (!before.Contains(r)) SelectionChanged(this, new Data.SelectionChangedEventArgs(System.ComponentModel.CollectionChangeAction.Add, r));
+            foreach (int r in before)
+                if (!now.Contains(r)) SelectionChanged(this, new Data.SelectionChangedEventArgs(System.ComponentModel.CollectionChangeAction.Remove, r));
+        }
+
         public event FocusedRowChangedEventHandler FocusedRowChanged;
-        public event EventHandler FocusedRowObjectChanged;
+        public event EventHandler Layout;
+        public event FocusedRowObjectChangedEventHandler FocusedRowObjectChanged;
+        public event RowFilterEventHandler CustomRowFilter;
+        public event PrintInitializeEventHandler PrintInitialize;
+        public event BeforePrintRowEventHandler BeforePrintRow;
+        public event DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventHandler ValidatingEditor;
+        public event DevExpress.Data.CustomSummaryEventHandler CustomSummaryCalculate;
+
+        internal void RaiseValidatingEditor(DevExpress.XtraEditors.Controls.BaseContainerValidateEditorEventArgs e) { ValidatingEditor?.Invoke(this, e); }
         public event CellValueChangedEventHandler CellValueChanged;
         public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;
+        public event CustomColumnDataEventHandler CustomUnboundColumnData;
         public event EventHandler ColumnFilterChanged;
         public event Grid.InitNewRowEventHandler InitNewRow;
 
