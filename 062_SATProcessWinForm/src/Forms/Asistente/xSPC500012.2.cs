@@ -25,6 +25,7 @@ using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.Global;
 using SATProcessWinForm.Clasess.Customers;
 using SATProcessWinForm.Classes;
+using LORVAVEX.MINETRA.WinForms.Chk_Net.Classes;
 using SATProcessWinForm.Forms.DownloadCenter;
 using SATProcessWinForm.Forms.Volumenes;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
