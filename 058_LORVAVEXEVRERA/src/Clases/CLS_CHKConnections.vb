@@ -16,15 +16,19 @@ Public Class CLS_CHKConnections
     Public Property TransactionEstuder As SqlTransaction
     Public Property ConnectionPassword As SqlConnection
     Public Property TransactionPassword As SqlTransaction
+    ''' <summary>Connection strings of the three databases; empty ones are taken from the configuration (CONFIG).</summary>
+    Public Property SystemConnectionString As String
+    Public Property EstuderConnectionString As String
+    Public Property PassConnectionString As String
 #End Region
 
     Public Sub StartConnectionsAndTransactions()
         Try
-            ConnectionEbook = New SqlConnection([GLOBAL].CONFIG.SystemConnectionString)
+            ConnectionEbook = New SqlConnection(If(String.IsNullOrEmpty(SystemConnectionString), [GLOBAL].CONFIG.SystemConnectionString, SystemConnectionString))
             ConnectionEbook.Open()
-            ConnectionEstuder = New SqlConnection([GLOBAL].CONFIG.EstuderConnectionString)
+            ConnectionEstuder = New SqlConnection(If(String.IsNullOrEmpty(EstuderConnectionString), [GLOBAL].CONFIG.EstuderConnectionString, EstuderConnectionString))
             ConnectionEstuder.Open()
-            ConnectionPassword = New SqlConnection([GLOBAL].CONFIG.PassConnectionString)
+            ConnectionPassword = New SqlConnection(If(String.IsNullOrEmpty(PassConnectionString), [GLOBAL].CONFIG.PassConnectionString, PassConnectionString))
             ConnectionPassword.Open()
             ' All three connections are opened before any transaction begins. Each transaction
             ' belongs to its own connection and must be passed with commands against that

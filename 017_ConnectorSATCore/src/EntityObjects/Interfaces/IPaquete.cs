@@ -6,5 +6,7 @@ namespace ConnectorSATCore.EntityObjects.Interfaces
     public interface IPaquete
     {
         string IdPaquete { get; set; }
+        /// <summary>The package was already downloaded (SATProcessCore resumes a download with the rest).</summary>
+        bool Downloaded { get; set; }
     }
 }

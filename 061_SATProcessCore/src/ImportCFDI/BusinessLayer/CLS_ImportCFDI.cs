@@ -11,6 +11,7 @@ using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
 using ReaderCFDI.Loader;
 using SATProcessCore.DataLayer.Books;
+using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 
 namespace ImportCFDI.BusinessLayer
 {
@@ -101,10 +102,10 @@ namespace ImportCFDI.BusinessLayer
                 new CLS_FieldValues("FechaFacturacionSAT", fecha, ModEnums.FieldType.Fecha),
                 new CLS_FieldValues("FechaCertificacionSAT", fechaTimbrado, ModEnums.FieldType.Fecha),
                 new CLS_FieldValues("FechaTimbradoSAT", fechaTimbrado, ModEnums.FieldType.Fecha),
-                new CLS_FieldValues("AnioSAT", fecha.Year, ModEnums.FieldType.Numerico),
-                new CLS_FieldValues("MesSAT", fecha.Month, ModEnums.FieldType.Numerico),
+                new CLS_FieldValues("AnioSAT", fecha.Year, ModEnums.FieldType.NUMERICO),
+                new CLS_FieldValues("MesSAT", fecha.Month, ModEnums.FieldType.NUMERICO),
                 new CLS_FieldValues("OrigenSAT", issued ? "Clientes" : "Proveedores", ModEnums.FieldType.Alfanumerico),
-                new CLS_FieldValues("CanceladoSAT", 0, ModEnums.FieldType.Numerico)
+                new CLS_FieldValues("CanceladoSAT", 0, ModEnums.FieldType.NUMERICO)
             };
 
             System.Data.DataRow existing = master.SelectFirst("UUIDSAT = @UUID", new Hashtable { { "@UUID", uuid } });

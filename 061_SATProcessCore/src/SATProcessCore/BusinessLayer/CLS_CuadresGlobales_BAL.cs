@@ -17,6 +17,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
+using CLS_HELP = LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_HELP;
 
 namespace SATProcessCore.BusinessLayer
 {

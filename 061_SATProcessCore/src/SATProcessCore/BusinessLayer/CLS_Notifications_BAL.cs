@@ -393,7 +393,7 @@ namespace SATProcessCore.BusinessLayer
                                                                                                 info.SmtpLogin, EmailTemplateInfo.DisplayName,
                                                                                                 Emails.ToArray(), EmailTemplateInfo.Subject,
                                                                                                 EmailTemplateInfo.Body, false, true,
-                                                                                                AttachFileList.ToArray(), info.SmtpSSL, false);
+                                                                                                AttachFileList.ToArray(), info.SmtpSSL);
                                     }
                                     break;
                                 case CLS_Notificacion_Info.eSendingMethod.SENDGRID:

@@ -423,7 +423,7 @@ namespace SATProcessCore.BusinessLayer
                 query.AppendLine("END");
 
                 // Runs with the system connection string and a 120-second timeout.
-                SqlHelper.ExecuteNonQuery(query.ToString(), GLOBAL.CONFIG.SystemConnectionString, 120);
+                SqlHelper.ExecuteNonQuery(query.ToString(), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 120);
             }
             catch (Exception)
             {

@@ -13,7 +13,6 @@ using System.Xml;
 
 using SATProcessCore.DataLayer;
 using SATProcessCore.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using ServerZeroCore.BusinessLayer;
 using SATProcessCore.ProductsService;

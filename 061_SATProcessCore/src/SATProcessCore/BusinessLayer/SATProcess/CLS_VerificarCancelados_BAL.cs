@@ -304,7 +304,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
 
             // StartProcess returns the identifier that VerificacionCancelados uses to tie its work
             // to this run.
-            string IdentificadorUnico = AuditaCore.StartProcess(Enumeradores.Estado_Comprobante.Vigente, false);
+            string IdentificadorUnico = AuditaCore.StartProcess(ConnectorSATCore.EntityObjects.Enumeradores.Estado_Comprobante.Vigente, false);
             SolicitudSAT.InvoiceType invoiceType = TipoComprobante == CLS_SatCfdiDiarioInfo.Tipo.Emitidos ? SolicitudSAT.InvoiceType.Emited : SolicitudSAT.InvoiceType.Received;
 
             AuditaCore.VerificacionCancelados(project, invoiceType, IdentificadorUnico);

@@ -62,7 +62,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
         private readonly CLS_GeneralConfig_BAL GralConfigBAL;
 
-        private CLS_GeneralConfig_Info GralConfigInfo;
+        private SATProcessCore.EntityObjects.CLS_GeneralConfig_Info GralConfigInfo;
 
         private readonly CLS_Certificate_BAL _Certificate_BAL;
 

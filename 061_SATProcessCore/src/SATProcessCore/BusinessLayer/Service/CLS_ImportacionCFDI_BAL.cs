@@ -19,7 +19,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using SATProcessCore.BusinessLayer.Permissions;
-using LORVAVEX.MINETRA.CoreFoundation.System;
 using ReaderCFDI.Loader;
 using ReaderCFDI.Import;
 using ImportCFDI.BusinessLayer;

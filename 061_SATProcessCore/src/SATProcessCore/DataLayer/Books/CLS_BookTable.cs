@@ -12,6 +12,8 @@ using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using static LORVAVEX.EVRERA.GLOBAL;
+using CLS_Template = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template;
+using Functions = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions;
 
 namespace SATProcessCore.DataLayer.Books
 {

@@ -395,11 +395,11 @@ namespace SATProcessCore.DataLayer.DownloadCenter
                 
                 var HeaderFields = new List<CLS_FieldValues>
                 {
-                    new CLS_FieldValues("SchedulingDocumentId", SchedulingCompaniesInfo.SchedulingDocumentId.ToString(), ModEnums.FieldType.Numerico),
-                    new CLS_FieldValues("CompanyId", SchedulingCompaniesInfo.CompanyId.ToString(), ModEnums.FieldType.Numerico),
+                    new CLS_FieldValues("SchedulingDocumentId", SchedulingCompaniesInfo.SchedulingDocumentId.ToString(), ModEnums.FieldType.NUMERICO),
+                    new CLS_FieldValues("CompanyId", SchedulingCompaniesInfo.CompanyId.ToString(), ModEnums.FieldType.NUMERICO),
                     new CLS_FieldValues("Rfc", SchedulingCompaniesInfo.Rfc.Trim(), ModEnums.FieldType.Texto),
                     new CLS_FieldValues("Company", SchedulingCompaniesInfo.Company.Trim(), ModEnums.FieldType.Texto),
-                    new CLS_FieldValues("Status", Convert.ToInt32(SchedulingCompaniesInfo.Status).ToString().Trim(), ModEnums.FieldType.Numerico),
+                    new CLS_FieldValues("Status", Convert.ToInt32(SchedulingCompaniesInfo.Status).ToString().Trim(), ModEnums.FieldType.NUMERICO),
                     new CLS_FieldValues("Result", SchedulingCompaniesInfo.Result, ModEnums.FieldType.Texto),
                     new CLS_FieldValues("Information", SchedulingCompaniesInfo.Information, ModEnums.FieldType.Texto)
                 };
@@ -452,11 +452,11 @@ namespace SATProcessCore.DataLayer.DownloadCenter
                 
                 var HeaderFields = new List<CLS_FieldValues>
                 {
-                    new CLS_FieldValues("SchedulingDocumentId", SchedulingCompaniesInfo.SchedulingDocumentId.ToString(), ModEnums.FieldType.Numerico),
-                    new CLS_FieldValues("CompanyId", SchedulingCompaniesInfo.CompanyId.ToString(), ModEnums.FieldType.Numerico),
+                    new CLS_FieldValues("SchedulingDocumentId", SchedulingCompaniesInfo.SchedulingDocumentId.ToString(), ModEnums.FieldType.NUMERICO),
+                    new CLS_FieldValues("CompanyId", SchedulingCompaniesInfo.CompanyId.ToString(), ModEnums.FieldType.NUMERICO),
                     new CLS_FieldValues("Rfc", SchedulingCompaniesInfo.Rfc.Trim(), ModEnums.FieldType.Texto),
                     new CLS_FieldValues("Company", SchedulingCompaniesInfo.Company.Trim(), ModEnums.FieldType.Texto),
-                    new CLS_FieldValues("Status", Convert.ToInt32(SchedulingCompaniesInfo.Status).ToString(), ModEnums.FieldType.Numerico),
+                    new CLS_FieldValues("Status", Convert.ToInt32(SchedulingCompaniesInfo.Status).ToString(), ModEnums.FieldType.NUMERICO),
                     new CLS_FieldValues("Result", SchedulingCompaniesInfo.Result?.Trim(), ModEnums.FieldType.Texto),
                     new CLS_FieldValues("Information", SchedulingCompaniesInfo.Information, ModEnums.FieldType.Texto)
                 };

@@ -1,5 +1,4 @@
 using Minetra = LORVAVEX.MINETRA.CoreFoundation;
-using Presentation = LORVAVEX.MINETRA.Presentation;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.EVRERA.DataAccess;

@@ -3,7 +3,6 @@
 using LORVAVEX.MINETRA.CoreFoundation.Common;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.Reflection;
 using LORVAVEX.EVRERA.DataAccess;
 using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.EntityObjects.Enums.Historics;

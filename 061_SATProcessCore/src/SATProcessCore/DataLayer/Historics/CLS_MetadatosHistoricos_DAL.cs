@@ -1,6 +1,6 @@
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
@@ -165,17 +165,17 @@ namespace SATProcessCore.DataLayer.Historics
                 {
                     List<CLS_FieldValues> LstFields = new List<CLS_FieldValues>()
                     {
-                        new CLS_FieldValues("UUID", MetadatoSAT.UUID, FieldType.String),
-                        new CLS_FieldValues("RFCEmisor", MetadatoSAT.RFCEmisor, FieldType.String),
-                        new CLS_FieldValues("NombreEmisor", MetadatoSAT.NombreEmisor, FieldType.String),
-                        new CLS_FieldValues("RFCReceptor", MetadatoSAT.RFCReceptor, FieldType.String),
-                        new CLS_FieldValues("NombreReceptor", MetadatoSAT.NombreReceptor, FieldType.String),
-                        new CLS_FieldValues("RFCPAC", MetadatoSAT.RFCPAC, FieldType.String),
+                        new CLS_FieldValues("UUID", MetadatoSAT.UUID, FieldType.STRING),
+                        new CLS_FieldValues("RFCEmisor", MetadatoSAT.RFCEmisor, FieldType.STRING),
+                        new CLS_FieldValues("NombreEmisor", MetadatoSAT.NombreEmisor, FieldType.STRING),
+                        new CLS_FieldValues("RFCReceptor", MetadatoSAT.RFCReceptor, FieldType.STRING),
+                        new CLS_FieldValues("NombreReceptor", MetadatoSAT.NombreReceptor, FieldType.STRING),
+                        new CLS_FieldValues("RFCPAC", MetadatoSAT.RFCPAC, FieldType.STRING),
                         new CLS_FieldValues("FechaCertificacionSAT", MetadatoSAT.FechaCertificacion.ToString(), FieldType.DateTime),
                         new CLS_FieldValues("FechaEmision", MetadatoSAT.FechaEmision.ToString().Trim(), FieldType.DateTime),
-                        new CLS_FieldValues("Monto", MetadatoSAT.Monto, FieldType.Numeric),
-                        new CLS_FieldValues("EfectoComprobante", MetadatoSAT.EfectoComprobante, FieldType.String),
-                        new CLS_FieldValues("Estatus", MetadatoSAT.Estatus, FieldType.String)
+                        new CLS_FieldValues("Monto", MetadatoSAT.Monto, FieldType.NUMERIC),
+                        new CLS_FieldValues("EfectoComprobante", MetadatoSAT.EfectoComprobante, FieldType.STRING),
+                        new CLS_FieldValues("Estatus", MetadatoSAT.Estatus, FieldType.STRING)
                     };
 
                     // DateTime.MinValue means the invoice has no cancellation date. In that case
@@ -206,18 +206,18 @@ namespace SATProcessCore.DataLayer.Historics
                 {
                     List<CLS_FieldValues> LstFields = new List<CLS_FieldValues>()
                     {
-                        new CLS_FieldValues("UUID", MetadatoSAT.UUID, FieldType.String),
-                        new CLS_FieldValues("RFCEmisor", MetadatoSAT.RFCEmisor, FieldType.String),
-                        new CLS_FieldValues("NombreEmisor", MetadatoSAT.NombreEmisor, FieldType.String),
-                        new CLS_FieldValues("RFCReceptor", MetadatoSAT.RFCReceptor, FieldType.String),
-                        new CLS_FieldValues("NombreReceptor", MetadatoSAT.NombreReceptor, FieldType.String),
-                        new CLS_FieldValues("RFCPAC", MetadatoSAT.RFCPAC, FieldType.String),
-                        new CLS_FieldValues("FechaCertificacionSAT", MetadatoSAT.FechaCertificacion.ToString(), FieldType.String),
+                        new CLS_FieldValues("UUID", MetadatoSAT.UUID, FieldType.STRING),
+                        new CLS_FieldValues("RFCEmisor", MetadatoSAT.RFCEmisor, FieldType.STRING),
+                        new CLS_FieldValues("NombreEmisor", MetadatoSAT.NombreEmisor, FieldType.STRING),
+                        new CLS_FieldValues("RFCReceptor", MetadatoSAT.RFCReceptor, FieldType.STRING),
+                        new CLS_FieldValues("NombreReceptor", MetadatoSAT.NombreReceptor, FieldType.STRING),
+                        new CLS_FieldValues("RFCPAC", MetadatoSAT.RFCPAC, FieldType.STRING),
+                        new CLS_FieldValues("FechaCertificacionSAT", MetadatoSAT.FechaCertificacion.ToString(), FieldType.STRING),
                         new CLS_FieldValues("FechaEmision", MetadatoSAT.FechaEmision.ToString().Trim(), FieldType.DateTime),
-                        new CLS_FieldValues("Monto", MetadatoSAT.Monto, FieldType.String),
-                        new CLS_FieldValues("EfectoComprobante", MetadatoSAT.EfectoComprobante, FieldType.String),
-                        new CLS_FieldValues("Estatus", MetadatoSAT.Estatus, FieldType.String),
-                        new CLS_FieldValues("FechaCancelacion", MetadatoSAT.FechaCancelacion.ToString(), FieldType.String)
+                        new CLS_FieldValues("Monto", MetadatoSAT.Monto, FieldType.STRING),
+                        new CLS_FieldValues("EfectoComprobante", MetadatoSAT.EfectoComprobante, FieldType.STRING),
+                        new CLS_FieldValues("Estatus", MetadatoSAT.Estatus, FieldType.STRING),
+                        new CLS_FieldValues("FechaCancelacion", MetadatoSAT.FechaCancelacion.ToString(), FieldType.STRING)
                     };
 
                     // Updates the record identified by the entity's ID. It returns 0 when the

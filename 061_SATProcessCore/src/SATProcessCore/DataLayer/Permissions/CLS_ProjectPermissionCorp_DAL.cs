@@ -1,7 +1,5 @@
-using LORVAVEX.MINETRA.CoreFoundation.Base.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Corp.BusinessLayer;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.DataAccess;
 using SATProcessCore.EntityObjects.Permissions;

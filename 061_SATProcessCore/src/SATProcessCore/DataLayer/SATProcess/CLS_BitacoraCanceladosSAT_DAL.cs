@@ -3,7 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
-using ImportCFDI.metadatos;
+using static ImportCFDI.metadatos;
 using LORVAVEX.EVRERA.DataAccess;
 using SATProcessCore.DataLayer.Books;
 using SATProcessCore.EntityObjects.Enums;

@@ -295,9 +295,9 @@ namespace SATProcessCore.DataLayer.SATProcess
                 // "1" or "0".
                 Header_Fields.Add(new CLS_FieldValues("Anio", CuadresGlobales_AUD.Anio.ToString().Trim(), ModEnums.FieldType.Decimal));
                 Header_Fields.Add(new CLS_FieldValues("ProjectId", CuadresGlobales_AUD.ProjectId.ToString().Trim(), ModEnums.FieldType.Decimal));
-                Header_Fields.Add(new CLS_FieldValues("Proyecto", CuadresGlobales_AUD.Proyecto, ModEnums.FieldType.String));
+                Header_Fields.Add(new CLS_FieldValues("Proyecto", CuadresGlobales_AUD.Proyecto, ModEnums.FieldType.STRING));
                 Header_Fields.Add(new CLS_FieldValues("NumeroMes", CuadresGlobales_AUD.NumeroMes.ToString().Trim(), ModEnums.FieldType.Decimal));
-                Header_Fields.Add(new CLS_FieldValues("Mes", CuadresGlobales_AUD.Mes, ModEnums.FieldType.String));
+                Header_Fields.Add(new CLS_FieldValues("Mes", CuadresGlobales_AUD.Mes, ModEnums.FieldType.STRING));
                 Header_Fields.Add(new CLS_FieldValues("Porcentaje", CuadresGlobales_AUD.Porcentaje.ToString().Trim(), ModEnums.FieldType.Decimal));
                 Header_Fields.Add(new CLS_FieldValues("MetaDatosCompletos", (CuadresGlobales_AUD.MetaDatosCompletos ? "1" : "0"), ModEnums.FieldType.Boolean));
                 Header_Fields.Add(new CLS_FieldValues("PorcentajeMetadatos", CuadresGlobales_AUD.PorcentajeMetadatos.ToString(), ModEnums.FieldType.Decimal));
@@ -337,9 +337,9 @@ namespace SATProcessCore.DataLayer.SATProcess
                 List<CLS_FieldValues> Header_Fields = new List<CLS_FieldValues>();
                 Header_Fields.Add(new CLS_FieldValues("Anio", CuadresGlobales_AUD.Anio.ToString().Trim(), ModEnums.FieldType.Decimal));
                 Header_Fields.Add(new CLS_FieldValues("ProjectId", CuadresGlobales_AUD.ProjectId.ToString().Trim(), ModEnums.FieldType.Decimal));
-                Header_Fields.Add(new CLS_FieldValues("Proyecto", CuadresGlobales_AUD.Proyecto, ModEnums.FieldType.String));
+                Header_Fields.Add(new CLS_FieldValues("Proyecto", CuadresGlobales_AUD.Proyecto, ModEnums.FieldType.STRING));
                 Header_Fields.Add(new CLS_FieldValues("NumeroMes", CuadresGlobales_AUD.NumeroMes.ToString().Trim(), ModEnums.FieldType.Decimal));
-                Header_Fields.Add(new CLS_FieldValues("Mes", CuadresGlobales_AUD.Mes, ModEnums.FieldType.String));
+                Header_Fields.Add(new CLS_FieldValues("Mes", CuadresGlobales_AUD.Mes, ModEnums.FieldType.STRING));
                 Header_Fields.Add(new CLS_FieldValues("Porcentaje", CuadresGlobales_AUD.Porcentaje.ToString().Trim(), ModEnums.FieldType.Decimal));
                 Header_Fields.Add(new CLS_FieldValues("MetaDatosCompletos", (CuadresGlobales_AUD.MetaDatosCompletos ? "1" : "0"), ModEnums.FieldType.Boolean));
                 Header_Fields.Add(new CLS_FieldValues("PorcentajeMetadatos", CuadresGlobales_AUD.PorcentajeMetadatos.ToString(), ModEnums.FieldType.Decimal));

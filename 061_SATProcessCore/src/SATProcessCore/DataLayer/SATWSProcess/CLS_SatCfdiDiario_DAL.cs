@@ -5,7 +5,7 @@ using System.Collections.Generic;
 using System.Text;
 using HtmlAgilityPack;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.EVRERA.BackgroundTask;
 
@@ -57,11 +57,11 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 {
                     List<CLS_FieldValues> Fields = new List<CLS_FieldValues>();
                     // Enums are stored as their integer values, and MasQuinientos as 1 or 0.
-                    Fields.Add(new CLS_FieldValues("TipoComprobante", ((int)CFDIDiarioInfo.TipoComprobante).ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("Cantidad", CFDIDiarioInfo.Cantidad.ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("MasQuinientos", ((CFDIDiarioInfo.MasQuinientos) ? 1 : 0).ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("Estatus", ((int)CFDIDiarioInfo.Estatus).ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("IdSolicitud", CFDIDiarioInfo.IdSolicitud.ToString(), FieldType.Numeric));
+                    Fields.Add(new CLS_FieldValues("TipoComprobante", ((int)CFDIDiarioInfo.TipoComprobante).ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("Cantidad", CFDIDiarioInfo.Cantidad.ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("MasQuinientos", ((CFDIDiarioInfo.MasQuinientos) ? 1 : 0).ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("Estatus", ((int)CFDIDiarioInfo.Estatus).ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("IdSolicitud", CFDIDiarioInfo.IdSolicitud.ToString(), FieldType.NUMERIC));
                     Fields.Add(new CLS_FieldValues("Fecha", CFDIDiarioInfo.Fecha.ToString(), FieldType.Date));
                     // Returns the document number assigned by the book insert.
                     return Functions.InsertinBook(BookName, Fields, null, ConnectionString);
@@ -89,9 +89,9 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 {
                     List<CLS_FieldValues> Fields = new List<CLS_FieldValues>();
                     Fields.Add(new CLS_FieldValues("Fecha", CFDIDiarioInfo.Fecha.ToString(), FieldType.Date));
-                    Fields.Add(new CLS_FieldValues("TipoComprobante", ((int)CFDIDiarioInfo.TipoComprobante).ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("Cantidad", CFDIDiarioInfo.Cantidad.ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("MasQuinientos", ((CFDIDiarioInfo.MasQuinientos) ? 1 : 0).ToString(), FieldType.Numeric));
+                    Fields.Add(new CLS_FieldValues("TipoComprobante", ((int)CFDIDiarioInfo.TipoComprobante).ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("Cantidad", CFDIDiarioInfo.Cantidad.ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("MasQuinientos", ((CFDIDiarioInfo.MasQuinientos) ? 1 : 0).ToString(), FieldType.NUMERIC));
                     // Only date, type, quantity and the flag are written. Estatus and IdSolicitud
                     // keep their stored values.
                     return Functions.UpdateinBook(BookName, Fields, null, CFDIDiarioInfo.Id, ConnectionString);
@@ -112,8 +112,8 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 if (CFDIDiarioInfo != null)
                 {
                     List<CLS_FieldValues> Fields = new List<CLS_FieldValues>();
-                    Fields.Add(new CLS_FieldValues("Estatus", ((int)CFDIDiarioInfo.Estatus).ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("IdSolicitud", CFDIDiarioInfo.IdSolicitud.ToString(), FieldType.Numeric));
+                    Fields.Add(new CLS_FieldValues("Estatus", ((int)CFDIDiarioInfo.Estatus).ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("IdSolicitud", CFDIDiarioInfo.IdSolicitud.ToString(), FieldType.NUMERIC));
                     // Only Estatus and IdSolicitud are written for the row identified by Id.
                     return Functions.UpdateinBook(BookName, Fields, null, CFDIDiarioInfo.Id, ConnectionString);
                 }
@@ -140,9 +140,9 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     // Cantidad and MasQuinientos are not written here. Until a later update sets
                     // Cantidad, the range queries that require it skip the row.
                     Fields.Add(new CLS_FieldValues("Fecha", CFDIDiarioInfo.Fecha.ToString(), FieldType.Date));
-                    Fields.Add(new CLS_FieldValues("TipoComprobante", ((int)CFDIDiarioInfo.TipoComprobante).ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("Estatus", ((int)CFDIDiarioInfo.Estatus).ToString(), FieldType.Numeric));
-                    Fields.Add(new CLS_FieldValues("IdSolicitud", CFDIDiarioInfo.IdSolicitud.ToString(), FieldType.Numeric));
+                    Fields.Add(new CLS_FieldValues("TipoComprobante", ((int)CFDIDiarioInfo.TipoComprobante).ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("Estatus", ((int)CFDIDiarioInfo.Estatus).ToString(), FieldType.NUMERIC));
+                    Fields.Add(new CLS_FieldValues("IdSolicitud", CFDIDiarioInfo.IdSolicitud.ToString(), FieldType.NUMERIC));
                     return Functions.InsertinBook(BookName, Fields, null, ConnectionString);
                 }
                 else

@@ -10,7 +10,7 @@ using System.Linq;
 using System.Text;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 
 namespace SATProcessCore.DataLayer.SATWSProcess
@@ -129,8 +129,8 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         // that test "Padre IS NULL OR Padre = ''" treat both as having no parent.
                         ImportDataList.Add(new CLS_FieldValues("Padre", SolicitudInfo.Padre == null ? null : SolicitudInfo.Padre.ToString(), ModEnums.FieldType.Txt));
                         ImportDataList.Add(new CLS_FieldValues("NivelDivision", string.Format("{0}", SolicitudInfo.NivelDivision), ModEnums.FieldType.Num));
-                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.Bit));
-                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.Bit));
+                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.bit));
+                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.bit));
 
                         // The insert result comes straight from InsertinBook. This class does not
                         // check the value or the row it refers to.
@@ -183,8 +183,8 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         ImportDataList.Add(new CLS_FieldValues("IdSolicitudUsuario", SolicitudInfo.IdSolicitudUsuario, ModEnums.FieldType.Txt));
                         ImportDataList.Add(new CLS_FieldValues("Padre", SolicitudInfo.Padre, ModEnums.FieldType.Txt));
                         ImportDataList.Add(new CLS_FieldValues("NivelDivision", string.Format("{0}", SolicitudInfo.NivelDivision), ModEnums.FieldType.Num));
-                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.Bit));
-                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.Bit));
+                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.bit));
+                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.bit));
 
                         // The update targets the row by SolicitudInfo.Id, and every listed column
                         // is overwritten with the object's current values.

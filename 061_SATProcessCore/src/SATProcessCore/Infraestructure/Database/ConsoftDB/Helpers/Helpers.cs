@@ -1,4 +1,4 @@
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.ValueObjects;
 using System;
@@ -27,20 +27,20 @@ namespace SATProcessCore.Infraestructure.Database.ConsoftDB.Helpers
                     object? valObject = prop.GetValue(MyObject);
                     Type theType = prop.PropertyType;
 
-                    FieldType type = FieldType.TEXT;
+                    FieldType type = FieldType.Text;
                     // Type.ToString returns full names such as System.Double, so these comparisons
                     // never match and every property is typed TEXT.
                     if (theType.ToString() == "double" || theType.ToString() == "int")
                     {
-                        type = FieldType.CURRENCY;
+                        type = FieldType.Currency;
                     }
                     if (theType.ToString() == "date")
                     {
-                        type = FieldType.DATE;
+                        type = FieldType.Date;
                     }
                     if (theType.ToString() == "bool")
                     {
-                        type = FieldType.BOOL;
+                        type = FieldType.Bool;
                     }
 
                     IPropertiesKeyValue property = new PropertiesKeyValue(nameObject, valObject, type);

@@ -25,7 +25,6 @@ using System.Threading.Tasks;
 using Ionic.Zip;
 using SATProcessCore.BusinessLayer.SATProcess;
 using SATProcessCore.EntityObjects.Enums;
-using LORVAVEX.MINETRA.CoreFoundation.Global;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 {

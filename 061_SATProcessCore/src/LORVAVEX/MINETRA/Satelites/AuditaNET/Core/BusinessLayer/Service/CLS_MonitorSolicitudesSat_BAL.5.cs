@@ -1,8 +1,3 @@
-using LORVAVEX.MINETRA.CoreFoundation.Connector.KMF.SyncRootKeysGenerator.SyncServices.RESTful.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Connector.SAT.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Connector.SAT.BusinessLayer.Reports;
-using LORVAVEX.MINETRA.CoreFoundation.Connector.SAT.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.Connector.SAT.EntityObjects.CFDReports;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
@@ -37,11 +32,9 @@ using System.Security.Cryptography;
 using System.Security.Cryptography.X509Certificates;
 using System.Threading;
 using System.Threading.Tasks;
-using static LORVAVEX.MINETRA.CoreFoundation.Core.BusinessLayer.CLS_HelperDB_File_BAL;
-using static LORVAVEX.MINETRA.CoreFoundation.Core.EntityObjects.GLOBAL;
-using static LORVAVEX.MINETRA.CoreFoundation.Core.EntityObjects.GLOBAL.Enumerations.eDocumentos;
 using static ServerZeroCore.Global.Enumeradores;
 using ePeriodicidad = ServerZeroCore.Global.Enumeradores.ePeriodicidad;
+using CLS_Bitacora_Info = SATProcessCore.EntityObjects.CLS_Bitacora_Info;
 
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
