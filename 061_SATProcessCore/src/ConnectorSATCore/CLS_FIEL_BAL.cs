@@ -60,7 +60,7 @@ namespace ConnectorSATCore
                     RFC = fielTemporal.RFC
                 };
 
-                LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book bo_book = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book();
+                LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book bo_book = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
                 bo_book.ConnectionString = this.ConnectionString;
                 LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo bookInfo = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo();
                 bookInfo = bo_book.GetBook("Aud_FielTemporal");

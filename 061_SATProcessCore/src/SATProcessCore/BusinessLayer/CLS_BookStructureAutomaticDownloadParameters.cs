@@ -1,4 +1,4 @@
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using SATProcessCore.DataLayer.Books;
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
 

@@ -176,10 +176,10 @@ namespace SATProcessCore.BusinessLayer.SATProcess
         /// <summary>
         /// Colección de campos para la plantilla del eBook BitacoraCuadre_AUD
         /// </summary>
-        /// <returns>Retorna un objeto de tipo LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection</returns>
-        public LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection GetTemplateFieldCollection()
+        /// <returns>Retorna un objeto de tipo LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection</returns>
+        public LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection GetTemplateFieldCollection()
         {
-            LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection TempCollection = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
+            LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection TempCollection = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection();
 
             //Field = Coord_X, Coord_Y, FieldName, Description, FieldType, Letter, Width, Length, isMandatory, BaseField, Hide, MultiLine, Read_Only, IsEmail, DefaultValue, SectionType
             List<string> liFields = new List<string>();

@@ -22,6 +22,7 @@ using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.EntityObjects.SATWSProcess;
+using CLS_Bitacora = LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora;
 
 namespace SATProcessCore.BusinessLayer.SATProcess
 {

@@ -140,7 +140,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 CLS_ServiceSettings.ServiceUser = userPermission.UserLogin;
                 CLS_ServiceSettings.ServiceUserPassword = userPermission.UserPassword;
                 CLS_ServiceSettings.ServiceUserInitials = userPermission.UserInitials;
-                CLS_Execute executeBAL = new CLS_Execute();
+                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute executeBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute();
                 string[] csTerminalParams = new string[]
                 {
                     userPermission.UserLogin,

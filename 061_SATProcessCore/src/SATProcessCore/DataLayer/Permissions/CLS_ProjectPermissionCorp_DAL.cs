@@ -54,7 +54,7 @@ namespace SATProcessCore.DataLayer.Permissions
                 lock (LockObject)
                 {
                     var projectPermission = new ProjectPermission();
-                    var user = CLS_User_BAL.GetUserByInitials(userInitials) as CLS_USUARIO;
+                    var user = CLS_USUARIO.GetUsuaurioByIniciales_(userInitials);
 
                     projectPermission.UserInitials = user?.Iniciales;
                     projectPermission.UserLogin = user?.Login;
@@ -269,7 +269,7 @@ namespace SATProcessCore.DataLayer.Permissions
         {
             try
             {
-                return CLS_User_BAL.GetUserByInitials(Initials) as CLS_USUARIO;
+                return CLS_USUARIO.GetUsuaurioByIniciales_(Initials);
             }
             catch (Exception)
             {

@@ -1140,9 +1140,9 @@ public class CLS_SolicitudUsuario_BAL
     /// type, 3 length, 4 hidden, 5 mandatory, 6 base field, 7 multiline, 8 read-only, 9 e-mail, 10
     /// default value, 11 section. Text is split on commas, so no value may contain a comma.
     /// </summary>
-    public LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection GetTemplateFieldCollection()
+    public LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection GetTemplateFieldCollection()
     {
-        LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection col_fields = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
+        LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection col_fields = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection();
         int Coord_Y, Inc_Coord_Y, Tab_Index, Inc_Tab_Index;
         List<string> Campos = new List<string>();
         Campos.Add(string.Format("{0},{1},{2},{3},{4},{5},{6},{7},{8},{9},{10},{11}", "IdInterno", "Identificador interno", "Texto", "50", "No", "Si", "0", "No", "No", "No", "", "E"));

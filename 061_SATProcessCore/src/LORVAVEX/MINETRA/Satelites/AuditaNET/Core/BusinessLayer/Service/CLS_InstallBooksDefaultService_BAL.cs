@@ -42,7 +42,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 string tableHeader = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString }.GetHeaderTableName(BookName);
                 string sql = "SELECT * FROM " + tableHeader + " WHERE NUM_DOC >= 0";
-                int bookId = new CoreFoundation.eBOOK.BusinessLayer.CLS_Book { ConnectionString = ConnectionString }.GetBook(BookName).Id;
+                int bookId = new CoreFoundation.eBook.BusinessLayer.CLS_Book { ConnectionString = ConnectionString }.GetBook(BookName).Id;
                 // Round-tripping through the short date string drops the time part, so every row
                 // of a run carries today's date at midnight.
                 DateTime defaultDate = Convert.ToDateTime(DateTime.Now.ToShortDateString());
@@ -113,7 +113,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         private void UpdateBulk(string BookName)
         {
             string tableHeader = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString }.GetHeaderTableName(BookName);
-            int bloqId = new CoreFoundation.eBOOK.BusinessLayer.CLS_Book { ConnectionString = ConnectionString }.GetBook(BookName).Id;
+            int bloqId = new CoreFoundation.eBook.BusinessLayer.CLS_Book { ConnectionString = ConnectionString }.GetBook(BookName).Id;
 
             var sbInstruction = new StringBuilder();
             // Both statements run as one batch: document numbers are copied from CVE_ENC first, so
