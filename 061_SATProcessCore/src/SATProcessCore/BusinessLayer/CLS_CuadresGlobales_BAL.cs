@@ -345,7 +345,7 @@ namespace SATProcessCore.BusinessLayer
                         buttonInfo.ProgramSectionName = CLS_ButtonInfo.eSectionProgramName.btnDashBoardsSAT.ToString();
                         buttonInfo.Prompt = "Ver faltantes.";
                         buttonInfo.ProcessType = CLS_ButtonInfo.eType.DocumentList;
-                        buttonInfo.ConsoftOptionType = CLS_OptionTypeInfo.eConsoftElement.OrBusinessShotcutType;
+                        buttonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.OrBusinessShotcutType;
                         buttonInfo.Description = "Permite ver los comprobantes que faltan por descargar.";
                         // If the subset could not be created, subsetinfo is null and this line
                         // throws; the error is then reported through the outer catch.
@@ -354,7 +354,7 @@ namespace SATProcessCore.BusinessLayer
                         // These parameters pass the year and month selected on the dashboard into
                         // the subset report's first and second filters. The order must match the
                         // @ANIO then @MES questions of the pending-invoices report.
-                        buttonInfo.ConsoftParameters = "FILTER_PARM01=&ANIO;FILTER_PARM02=&NUMEROMES";
+                        buttonInfo.MinetraParameters = "FILTER_PARM01=&ANIO;FILTER_PARM02=&NUMEROMES";
                         buttonInfo.Enabled = true;
                         // The icon path is relative to the working directory. The icon is set only
                         // when the file is actually there, so a missing image just leaves the
