@@ -20,6 +20,7 @@ using SATProcessCore.BusinessLayer.SATProcess;
 using SATProcessCore.BusinessLayer.SATWSProcess;
 using System.Drawing;
 using System.Drawing.Imaging;
+using SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes;
 
 namespace SATProcessCore.BusinessLayer
 {

@@ -30,6 +30,7 @@ using SATProcessWinForm.Forms.DownloadCenter;
 using SATProcessWinForm.Forms.Volumenes;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
+using Funciones = SATProcessCore.Global.Funciones;
 
 namespace SATProcessWinForm.Forms.Asistente
 {

@@ -33,6 +33,7 @@ namespace SATProcessWinForm.Forms.Asistente
     using System.IO;
     using System.Linq;
     using System.Text;
+    using CLS_GeneralConfig_Info = SATProcessCore.EntityObjects.CLS_GeneralConfig_Info;
 
     public partial class xSPC500012 : eBookGeneralRibbonForm
     {

@@ -142,7 +142,7 @@ namespace SATProcessWinForm.Forms.Asistente
             }
 
             //lista de proyectos conectados a la central
-            List<SATProcessCore.SATProcessWS.CLS_ProjectConfiguration_Info> infoProjects = ws.SATProcessWS.GetProjects(projectId, false);
+            List<SATProcessCore.SATProcessWS.CLS_ProjectConfiguration_Info> infoProjects = ws.SATProcessWS.GetProjects(projectId, false)?.ToList();
             // A project that GetProjectFromSys cannot find is skipped without error.
             foreach (Project project in projects)
             {

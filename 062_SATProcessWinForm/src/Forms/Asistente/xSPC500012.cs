@@ -119,7 +119,7 @@ namespace SATProcessWinForm.Forms.Asistente
         private LayoutControlItem layoutControlItem20;
         private EmptySpaceItem emptySpaceItem7;
         private CheckEdit StartServiceCheckEdit;
-        private LookUpEdit ConsoftUserLookUpEdit;
+        private LookUpEdit MinetraUserLookUpEdit;
         private XtraFolderBrowserDialog RutaInstalacionXtraFolderBrowserDialog;
         private SpinEdit DayVerificationOfMonthlyClosingsSpinEdit;
         private WizardPage WizardPageDocumentsType;

@@ -45,6 +45,7 @@ using eReglasMensuales = ServerZeroCore.Global.Enumeradores.eReglasMensuales;
 using eExecutionType = SATProcessCore.EntityObjects.Enums.DownloadCenter.eExecutionType;
 using eStatus = SATProcessCore.EntityObjects.Enums.DownloadCenter.eStatus;
 using eProcessAs = SATProcessCore.EntityObjects.Enums.DownloadCenter.eProcessAs;
+using Funciones = SATProcessCore.Global.Funciones;
 
 namespace SATProcessWinForm.Forms.DownloadCenter
 {
@@ -1116,7 +1117,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 });
                 // The default is a plain download. It is replaced below only for metadata with the
                 // missing-CFDI option checked.
-                SchedulingDocumentInfo.ProcessAs = eProcessAs.Descargar;
+                SchedulingDocumentInfo.ProcessAs = eProcessAs.ORDINARIA;
                 
                 CLS_DownloadCenterTemplateFields_Info CLS_DownloadCenterTemplateFields_Info = ctrl_DownloadCenterTemplateFields1.GetDownloadCenterTemplateFields(DocumentTypeInfo.DocumentKey);
                 DateTime initialDate = CLS_DownloadCenterTemplateFields_Info.FechaInicial;
@@ -1139,11 +1140,11 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                     int MonthDays = DateTime.DaysInMonth(initialDate.Year, initialDate.Month);
                     // A full month counts as complete only if it also ends before the end of
                     // today, that is before today at 23:59:59. The current, unfinished month
-                    // therefore always goes to Revisar.
+                    // therefore always goes to REPASO_ESPECIAL.
                     bool IsCompleteMonth = CustomDays == MonthDays && EndDate < Now.Date.AddDays(1).AddSeconds(-1);
                     // With the missing-CFDI option on, a complete past month downloads from the
                     // list of missing documents. Any other range is only reviewed.
-                    SchedulingDocumentInfo.ProcessAs = IsCompleteMonth ? eProcessAs.DescargardeListadeFaltantes : eProcessAs.Revisar;
+                    SchedulingDocumentInfo.ProcessAs = IsCompleteMonth ? eProcessAs.REPASO_MENSUAL : eProcessAs.REPASO_ESPECIAL;
                 }
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()

@@ -10,30 +10,29 @@ using eStatus = SATProcessCore.EntityObjects.Enums.DownloadCenter.eStatus;
 namespace SATProcessWinForm.Forms.DownloadCenter
 {
     /// <summary>
-    /// Schedule of one document type in the configuration wizard: the execution time of each of
-    /// its default schedules (saved in DefaultDocumentTypeSchedules) and the companies the
-    /// document is downloaded for (SchedulingDocumentInfo.Companies). Aceptar closes with OK.
+    /// One default schedule of a document type in the configuration wizard: its execution time
+    /// (saved in DefaultDocumentTypeSchedules) and the companies the document is downloaded for
+    /// (SchedulingDocumentInfo.Companies). Aceptar closes with OK.
     /// </summary>
     public class xSPP170010 : DevExpress.XtraEditors.XtraForm
     {
         public List<Project> Projects { get; set; } = new List<Project>();
-        public CLS_DocumentType_Info DocumentTypeInfo { get; set; }
+        public CLS_DefaultDocumentTypeSchedules_Info DocumentTypeInfo { get; set; }
         public CLS_SchedulingDocument_Info SchedulingDocumentInfo { get; set; }
 
-        private readonly DataGridView SchedulesGrid = new DataGridView { Dock = DockStyle.Top, Height = 160, AutoGenerateColumns = false, AllowUserToAddRows = false };
+        private readonly DateTimePicker ExecutionTimePicker = new DateTimePicker { Dock = DockStyle.Top, Format = DateTimePickerFormat.Time, ShowUpDown = true };
         private readonly CheckedListBox CompaniesCheckedListBox = new CheckedListBox { Dock = DockStyle.Fill, CheckOnClick = true, DisplayMember = nameof(Project.Name) };
 
         public xSPP170010()
         {
-            Width = 560;
-            Height = 420;
+            Width = 480;
+            Height = 400;
             StartPosition = FormStartPosition.CenterParent;
-            SchedulesGrid.Columns.Add(new DataGridViewTextBoxColumn { DataPropertyName = nameof(CLS_DefaultDocumentTypeSchedules_Info.Name), HeaderText = "Programación", ReadOnly = true, Width = 220 });
-            SchedulesGrid.Columns.Add(new DataGridViewTextBoxColumn { DataPropertyName = nameof(CLS_DefaultDocumentTypeSchedules_Info.DefaultExecutionTime), HeaderText = "Hora de ejecución", DefaultCellStyle = { Format = "HH:mm" } });
             Button accept = new Button { Text = "Aceptar", Dock = DockStyle.Bottom };
             accept.Click += Accept_Click;
             Controls.Add(CompaniesCheckedListBox);
-            Controls.Add(SchedulesGrid);
+            Controls.Add(ExecutionTimePicker);
+            Controls.Add(new Label { Text = "Hora de ejecución", Dock = DockStyle.Top });
             Controls.Add(accept);
             Load += xSPP170010_Load;
         }
@@ -41,7 +40,8 @@ namespace SATProcessWinForm.Forms.DownloadCenter
         private void xSPP170010_Load(object sender, EventArgs e)
         {
             Text = DocumentTypeInfo?.Name;
-            SchedulesGrid.DataSource = DocumentTypeInfo?.DefaultValues ?? new List<CLS_DefaultDocumentTypeSchedules_Info>();
+            if (DocumentTypeInfo != null && DocumentTypeInfo.DefaultExecutionTime > ExecutionTimePicker.MinDate)
+                ExecutionTimePicker.Value = DocumentTypeInfo.DefaultExecutionTime;
             foreach (Project project in Projects ?? new List<Project>())
             {
                 bool scheduled = SchedulingDocumentInfo?.Companies?.Any(x => x.CompanyId == project.Id) ?? false;
@@ -53,18 +53,20 @@ namespace SATProcessWinForm.Forms.DownloadCenter
         {
             try
             {
-                SchedulesGrid.EndEdit();
-                CLS_DefaultDocumentTypeSchedules_BAL schedulesBAL = new CLS_DefaultDocumentTypeSchedules_BAL();
-                foreach (CLS_DefaultDocumentTypeSchedules_Info schedule in DocumentTypeInfo?.DefaultValues ?? new List<CLS_DefaultDocumentTypeSchedules_Info>())
-                    schedule.Id = schedulesBAL.Save(schedule);
+                if (DocumentTypeInfo != null)
+                {
+                    DocumentTypeInfo.DefaultExecutionTime = ExecutionTimePicker.Value;
+                    DocumentTypeInfo.Id = new CLS_DefaultDocumentTypeSchedules_BAL().Save(DocumentTypeInfo);
+                }
 
                 List<CLS_SchedulingCompanies_Info> companies = new List<CLS_SchedulingCompanies_Info>();
                 foreach (Project project in CompaniesCheckedListBox.CheckedItems.Cast<Project>())
                 {
-                    companies.Add(SchedulingDocumentInfo.Companies?.Find(x => x.CompanyId == project.Id)
+                    companies.Add(SchedulingDocumentInfo?.Companies?.Find(x => x.CompanyId == project.Id)
                         ?? new CLS_SchedulingCompanies_Info { CompanyId = project.Id, Company = project.Name, Status = eStatus.TOSTART });
                 }
-                SchedulingDocumentInfo.Companies = companies;
+                if (SchedulingDocumentInfo != null)
+                    SchedulingDocumentInfo.Companies = companies;
                 DialogResult = DialogResult.OK;
                 Close();
             }

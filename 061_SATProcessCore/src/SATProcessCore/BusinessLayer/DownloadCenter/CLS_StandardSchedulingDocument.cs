@@ -24,6 +24,7 @@ using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProces
 using static SATProcessCore.Global.Funciones;
 using CLS_Repaso_BAL = SATProcessCore.BusinessLayer.SATWSProcess.CLS_Repaso_BAL;
 using CLS_Repaso_Info = SATProcessCore.EntityObjects.SATWSProcess.CLS_Repaso_Info;
+using SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes;
 namespace SATProcessCore.BusinessLayer.DownloadCenter
 {
     public class CLS_StandardSchedulingDocument

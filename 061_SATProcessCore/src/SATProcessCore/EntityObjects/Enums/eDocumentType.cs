@@ -19,6 +19,21 @@ namespace SATProcessCore.EntityObjects.Enums
         CD_DECLARACION_RIF = 11,
         CD_DEVOLUCIONES = 12,
         CD_CONTABILIDAD_ELECTRONICA = 13,
-        CD_ACUSE_DE_CANCELACION = 14
+        CD_ACUSE_DE_CANCELACION = 14,
+        // documents of the download center template fields (SATProcessWinForm's Ctrl_DownloadCenterTemplateFields)
+        CFDIEmitidoPorPeriodo = 15,
+        CFDIRecibidoPorPeriodo = 16,
+        DiotPorPeriodo = 17,
+        RelacionDeDocumentosAConciliarPorPeriodo = 18,
+        DocumentosAConciliarNoOrigenCFDIPorPeriodo = 19,
+        CuentasAcreedorasDeudorasValidadasPorPeriodo = 20,
+        ReintegroPorConciliacion = 21,
+        DevolucionPorConciliacion = 22,
+        ListaDeDocumentosXEstatusDelDocumento = 23,
+        AutorizacionesYAnticipos = 24,
+        EdoCtaAntYAut = 25,
+        AuxiliarAnticipoNoAutorizado = 26,
+        AuxiliarGastoNoAutorizado = 27,
+        SolicitudesCFDI = 28
     }
 }

@@ -6,6 +6,7 @@ namespace SATProcessCore.EntityObjects.Enums
     public enum eServiceType
     {
         QA,
-        Productive
+        Productive,
+        TaskScheduler
     }
 }

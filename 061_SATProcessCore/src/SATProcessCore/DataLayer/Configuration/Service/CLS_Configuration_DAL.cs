@@ -36,7 +36,7 @@ namespace SATProcessCore.DataLayer.Configuration.Service
                 CLS_Configuration_Info configuration = new CLS_Configuration_Info
                 {
                     InstallationPath = AppDomain.CurrentDomain.BaseDirectory,
-                    ServiceType = eServiceType.Productive,
+                    ServiceType = eServiceType.TaskScheduler,
                     Port = Settings.Default.ServerZeroPort,
                     ExpirationHours = 24,
                     ParallelDownloads = 1,

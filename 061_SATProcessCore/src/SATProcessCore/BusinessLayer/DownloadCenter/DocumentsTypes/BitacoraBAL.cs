@@ -1,7 +1,7 @@
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using SATProcessCore.DataLayer.Books;
 
-namespace SATProcessCore.BusinessLayer
+namespace SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes
 {
     /// <summary>
     /// General log of the SATProcess processes (book Bitacora).

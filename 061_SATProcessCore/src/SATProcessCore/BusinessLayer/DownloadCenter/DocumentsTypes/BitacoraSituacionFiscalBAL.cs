@@ -4,19 +4,19 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using SATProcessCore.DataLayer.Books;
 using SATProcessCore.EntityObjects.DownloadCenter;
 
-namespace SATProcessCore.BusinessLayer
+namespace SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes
 {
     /// <summary>
-    /// Per-company log of the compliance opinion downloads of the scheduled documents (book BitacoraOpinionCumplimiento, same
+    /// Per-company log of the tax status certificate downloads of the scheduled documents (book BitacoraSituacionFiscal, same
     /// columns as the scheduled document log).
     /// </summary>
-    public class BitacoraOpinionCumplimientoBAL
+    public class BitacoraSituacionFiscalBAL
     {
-        public const string BookName = "BitacoraOpinionCumplimiento";
+        public const string BookName = "BitacoraSituacionFiscal";
         private readonly string TemplateVersion = "1.0.0.1";
         private readonly CLS_BookTable Table;
 
-        public BitacoraOpinionCumplimientoBAL(string ConnectionString)
+        public BitacoraSituacionFiscalBAL(string ConnectionString)
         {
             Table = new CLS_BookTable(BookName, ConnectionString);
         }

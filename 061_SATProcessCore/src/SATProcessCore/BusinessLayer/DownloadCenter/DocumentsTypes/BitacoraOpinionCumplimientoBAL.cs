@@ -4,19 +4,19 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using SATProcessCore.DataLayer.Books;
 using SATProcessCore.EntityObjects.DownloadCenter;
 
-namespace SATProcessCore.BusinessLayer
+namespace SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes
 {
     /// <summary>
-    /// Per-company log of the tax status certificate downloads of the scheduled documents (book BitacoraSituacionFiscal, same
+    /// Per-company log of the compliance opinion downloads of the scheduled documents (book BitacoraOpinionCumplimiento, same
     /// columns as the scheduled document log).
     /// </summary>
-    public class BitacoraSituacionFiscalBAL
+    public class BitacoraOpinionCumplimientoBAL
     {
-        public const string BookName = "BitacoraSituacionFiscal";
+        public const string BookName = "BitacoraOpinionCumplimiento";
         private readonly string TemplateVersion = "1.0.0.1";
         private readonly CLS_BookTable Table;
 
-        public BitacoraSituacionFiscalBAL(string ConnectionString)
+        public BitacoraOpinionCumplimientoBAL(string ConnectionString)
         {
             Table = new CLS_BookTable(BookName, ConnectionString);
         }
