@@ -29,7 +29,6 @@ namespace DevExpress.XtraBars
         public Bar StatusBar { get; set; }
         public object Images { get; set; }
         public object LargeImages { get; set; }
-        public bool AllowCustomization { get; set; } = true;
         public BarManagerCategoryCollection Categories { get; } = new BarManagerCategoryCollection();
         public bool AllowQuickCustomization { get; set; } = true;
 
@@ -77,5 +76,9 @@ namespace DevExpress.XtraBars
             if (initializing > 0) initializing--;
             Build();
         }
+        public bool TransparentEditorsMode { get; set; }
+        public bool UseAltKeyForMenu { get; set; } = true;
+        public bool UseF10KeyForMenu { get; set; } = true;
+
     }
 }

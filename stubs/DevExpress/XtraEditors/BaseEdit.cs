@@ -111,7 +111,8 @@ namespace DevExpress.XtraEditors
                 FormatEditValue(this, e);
                 if (e.Handled) return Convert.ToString(e.Value);
             }
-            return value == null || value is DBNull ? "" : Convert.ToString(value);
+            if (value == null || value is DBNull) return "";
+            return string.IsNullOrEmpty(properties.DisplayFormat.FormatString) ? Convert.ToString(value) : properties.DisplayFormat.GetDisplayText(value);
         }
 
         public override string Text
@@ -120,7 +121,7 @@ namespace DevExpress.XtraEditors
             set { EditValue = value; }
         }
 
-        public bool IsModified { get; set; }
+        internal bool IsModified { get; set; }
 
         public bool ReadOnly { get { return properties.ReadOnly; } set { properties.ReadOnly = value; } }
     }

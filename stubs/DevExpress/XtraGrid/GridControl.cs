@@ -10,8 +10,8 @@ namespace DevExpress.XtraGrid
     /// <summary>A data grid: shows DataSource through its MainView, using a hosted WinForms DataGridView.</summary>
     public class GridControl : Control, ISupportInitialize
     {
-        public const int InvalidRowHandle = int.MinValue;
-        public const int NewItemRowHandle = int.MinValue + 1;
+        internal const int InvalidRowHandle = int.MinValue;
+        internal const int NewItemRowHandle = int.MinValue + 1;
 
         readonly DataGridView table = new DataGridView();
         readonly Label caption = new Label { Dock = DockStyle.Top, Height = 22, TextAlign = System.Drawing.ContentAlignment.MiddleCenter, Visible = false };
@@ -55,10 +55,10 @@ namespace DevExpress.XtraGrid
             };
             table.Click += (s, e) => { OnClick(e); if (mainView != null) mainView.RaiseClick(e); };
             table.DoubleClick += (s, e) => { OnDoubleClick(e); if (mainView != null) mainView.RaiseDoubleClick(e); };
-            table.KeyDown += (s, e) => { OnKeyDown(e); if (mainView != null) mainView.RaiseKeyDown(e); };
+            table.KeyDown += (s, e) => { ProcessGridKey?.Invoke(this, e); if (e.Handled) return; OnKeyDown(e); if (mainView != null) mainView.RaiseKeyDown(e); };
             table.KeyUp += (s, e) => { OnKeyUp(e); if (mainView != null) mainView.RaiseKeyUp(e); };
             table.KeyPress += (s, e) => { OnKeyPress(e); if (mainView != null) mainView.RaiseKeyPress(e); };
-            table.MouseDown += (s, e) => { OnMouseDown(e); if (mainView != null) mainView.RaiseMouseDown(e); };
+            table.MouseDown += (s, e) => { var dx = DevExpress.Utils.DXMouseEventArgs.GetMouseArgs(e); OnMouseDown(dx); if (mainView != null) mainView.RaiseMouseDown(dx); };
             table.MouseUp += (s, e) => { OnMouseUp(e); if (mainView != null) mainView.RaiseMouseUp(e); };
             Controls.Add(table);
             Controls.Add(findBox);
@@ -119,8 +119,6 @@ namespace DevExpress.XtraGrid
         public ViewCollection ViewCollection { get; } = new ViewCollection();
 
         public XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new XtraEditors.Repository.RepositoryItemCollection();
-
-        public bool UseEmbeddedNavigator { get; set; }
         public object MenuManager { get; set; }
         public GridLevelNode LevelTree { get; } = new GridLevelNode();
 
@@ -139,7 +137,7 @@ namespace DevExpress.XtraGrid
                         string field = string.IsNullOrEmpty(item.FieldName) ? c.FieldName : item.FieldName;
                         var values = new System.Collections.Generic.List<object>();
                         for (int r = 0; r < view.RowCount; r++) values.Add(view.GetRowCellValue(r, field));
-                        item.SummaryValue = item.Compute(values);
+                        item.SummaryValue = item.SummaryType == DevExpress.Data.SummaryItemType.Custom ? view.CustomSummary(item) : item.Compute(values);
                         totals.Add(c.Caption + ": " + item.GetDisplayText(item.SummaryValue));
                     }
             footer.Text = string.Join("    ", totals);
@@ -211,8 +209,6 @@ namespace DevExpress.XtraGrid
 
         public void RefreshDataSource() { if (mainView != null) mainView.RefreshData(); }
 
-        public void ForceInitialize() { Rebind(); }
-
         public void BeginUpdate() { initializing++; }
 
         public void EndUpdate() { EndInit(); }
@@ -224,5 +220,13 @@ namespace DevExpress.XtraGrid
             if (initializing > 0) initializing--;
             Rebind();
         }
+
+        public ControlNavigator EmbeddedNavigator { get; } = new ControlNavigator();
+
+        public void ShowRibbonPrintPreview() { ShowPrintPreview(); }
+
+        /// <summary>Raised for keys pressed in the grid before it handles them.</summary>
+        public event KeyEventHandler ProcessGridKey;
+
     }
 }

@@ -19,6 +19,9 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public string Name { get; set; }
 
+        /// <summary>The list the view shows.</summary>
+        public virtual object DataSource { get { return null; } }
+
         /// <summary>The hosted DataGridView while this view is the grid's main view.</summary>
         internal DataGridView Table { get { return gridControl != null && gridControl.MainView == this ? gridControl.Table : null; } }
 
@@ -41,14 +44,10 @@ namespace DevExpress.XtraGrid.Views.Base
 
         public virtual void RefreshData() { Bind(); }
 
-        public void LayoutChanged() { Bind(); }
-
-        public bool IsFocusedView { get { return Table != null && Table.ContainsFocus; } }
-
         public event EventHandler Click;
         public event EventHandler DoubleClick;
         public event KeyEventHandler KeyDown;
-        public event KeyEventHandler KeyUp;
+        internal event KeyEventHandler KeyUp;
         public event KeyPressEventHandler KeyPress;
         public event MouseEventHandler MouseDown;
         public event MouseEventHandler MouseUp;

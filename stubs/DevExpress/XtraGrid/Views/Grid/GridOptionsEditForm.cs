@@ -3,8 +3,9 @@ namespace DevExpress.XtraGrid.Views.Grid
 {
     public class GridOptionsEditForm
     {
-        public int FormCaptionFormat { get; set; }
         public int EditFormColumnCount { get; set; } = 3;
+
+        public EditFormModifiedAction ActionOnModifiedRowChange { get; set; }
 
     }
 }

@@ -7,7 +7,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         bool columnAutoWidth = true, showIndicator = true, showColumnHeaders = true;
 
         public bool ColumnAutoWidth { get { return columnAutoWidth; } set { columnAutoWidth = value; Changed?.Invoke(); } }
-        public bool ShowIndicator { get { return showIndicator; } set { showIndicator = value; Changed?.Invoke(); } }
+        internal bool ShowIndicator { get { return showIndicator; } set { showIndicator = value; Changed?.Invoke(); } }
         public bool ShowColumnHeaders { get { return showColumnHeaders; } set { showColumnHeaders = value; Changed?.Invoke(); } }
         public bool ShowGroupPanel { get; set; } = true;
         public bool ShowFooter { get; set; }
@@ -21,6 +21,11 @@ namespace DevExpress.XtraGrid.Views.Grid
         public GridBestFitMode BestFitMode { get; set; }
         public GroupFooterShowMode GroupFooterShowMode { get; set; }
         public DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum ShowButtonMode { get; set; }
+
+        public DevExpress.Utils.DefaultBoolean ShowPreviewRowLines { get; set; }
+        public bool ShowGroupedColumns { get; set; }
+        public bool ShowErrorPanel { get; set; }
+        public NewItemRowPosition NewItemRowPosition { get; set; }
 
     }
 }
