@@ -41,6 +41,25 @@ namespace DevExpress.XtraEditors
 
         public IStyleController StyleController { get; set; }
 
+        SimpleButtonImageOptions imageOptions;
+
+        public SimpleButtonImageOptions ImageOptions
+        {
+            get
+            {
+                if (imageOptions == null)
+                {
+                    imageOptions = new SimpleButtonImageOptions();
+                    imageOptions.Changed = () =>
+                    {
+                        Image img = imageOptions.Image ?? ImageCollection.GetImage(imageOptions.ImageList ?? imageList, imageOptions.ImageIndex);
+                        if (img != null) base.Image = img;
+                    };
+                }
+                return imageOptions;
+            }
+        }
+
         public SuperToolTip SuperTip { get; set; }
 
 
