@@ -7,9 +7,7 @@ Namespace eBook.DataLayer
     ''' and the first field is the value it gives back.
     ''' </summary>
     Public Class CLS_HELP
-        Public Const TableName As String = "TabEst"
-
-        Public Property ConnectionString As String = PROCNASA.GLOBAL.CONFIG?.SystemConnectionString
+        Inherits CLS_TAB_EST
 
         Public Function GetHelp(ByVal HelpId As Integer) As CLS_TabEstInfo
             Return FirstOrNothing(Of CLS_TabEstInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [{1}] = @p0", TableName, CLS_TabEstInfo.FieldName.Id), HelpId))
@@ -18,11 +16,6 @@ Namespace eBook.DataLayer
         ''' <summary>The Id of the help with this code (0 when none).</summary>
         Public Function GetHelpId(ByVal HelpName As String) As Integer
             Return Convert.ToInt32(GetValue(ConnectionString, String.Format("SELECT [{1}] FROM [{0}] WHERE [{2}] = @p0", TableName, CLS_TabEstInfo.FieldName.Id, CLS_TabEstInfo.FieldName.Code), HelpName))
-        End Function
-
-        Public Function Insert(ByVal HelpInfo As CLS_TabEstInfo) As Integer
-            HelpInfo.Id = InsertEntity(ConnectionString, TableName, HelpInfo, "Id")
-            Return HelpInfo.Id
         End Function
 
         Public Function Update(ByVal HelpInfo As CLS_TabEstInfo) As Integer

@@ -32,6 +32,12 @@ Namespace eBOOK.DataLayer
             Load(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Cve_Doc] = @p0", TableName), Id))
         End Sub
 
+        ''' <summary>Loads the template with this Id from the database of the connection string.</summary>
+        Public Sub New(ByVal Id As Integer, ByVal ConnectionString As String)
+            Me.ConnectionString = ConnectionString
+            Load(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Cve_Doc] = @p0", TableName), Id))
+        End Sub
+
         ''' <summary>Loads the template with this name.</summary>
         Public Sub New(ByVal Description As String)
             Load(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Desc_Doc] = @p0", TableName), Description))

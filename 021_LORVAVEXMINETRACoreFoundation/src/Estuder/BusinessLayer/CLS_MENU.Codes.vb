@@ -37,5 +37,21 @@ Namespace Estuder.BusinessLayer
                                       .FileFullPath = AssemblyPath, .Parameters = Parameters, .ItemType = Types(0).Id,
                                       .ProgramCode = ProgramCode, .Icon = Icon, .UrlDocumentation = UrlDocumentacion})
         End Function
+
+        ''' <summary>
+        ''' A menu entry that opens an element by its Id (as in the overload without a code); the
+        ''' existing one when the code is taken, 0 when the option type is unknown.
+        ''' </summary>
+        Public Function CreateMenuOption(ByVal Code As String, ByVal ParentId As Integer, ByVal Caption As String, ByVal Description As String, ByVal OptionType As String, ByVal OptionId As Integer, ByVal Icon() As Byte, ByVal UrlDocumentation As String, ByVal ProgramCode As String) As Integer
+            Dim Existing As Integer = IdOfCode(Code)
+            If Existing > 0 Then Return Existing
+            Dim Id As Integer = CreateMenuOption(ParentId, Caption, Description, OptionType, OptionId, Icon, UrlDocumentation, ProgramCode)
+            If Id > 0 Then
+                Dim Entry As EntityObjects.CLS_MenuInfo = GetEntityObject(Id)
+                Entry.Code = Code
+                Save(Entry, Nothing)
+            End If
+            Return Id
+        End Function
     End Class
 End Namespace

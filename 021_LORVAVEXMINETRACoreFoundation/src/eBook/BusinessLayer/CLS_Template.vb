@@ -26,6 +26,8 @@ Namespace eBook.BusinessLayer
         Public Property CommonTemplate As Integer = 0
         Public Property Version As String = String.Empty
         Public Property TemplateType As EntityObjects.CLS_TemplateInfo.eType
+        ''' <summary>The book database the template and its fields are read from.</summary>
+        Public Property ConnectionString As String = PROCNASA.GLOBAL.CONFIG?.SystemConnectionString
 
         Private _Fields As CLS_Template_Field_Collection
         Public Property Fields As CLS_Template_Field_Collection
@@ -34,7 +36,7 @@ Namespace eBook.BusinessLayer
                 ' 0, the result for 0 stays cached after Id changes. Assign Nothing to force a
                 ' reload.
                 If _Fields Is Nothing Then
-                    _Fields = CLS_Template_Field_Collection.getTemplateFields(Id)
+                    _Fields = CLS_Template_Field_Collection.getTemplateFieldsFrom(Id, ConnectionString)
                 End If
                 Return _Fields
             End Get
@@ -82,6 +84,13 @@ Namespace eBook.BusinessLayer
 
         Sub New(ByVal Template_Id As Integer)
             Me.Load(Template_Id)
+        End Sub
+
+        ''' <summary>Loads the template with this Id from the book database of the connection string.</summary>
+        Sub New(ByVal Template_Id As Integer, ByVal ConnectionString As String)
+            Me.ConnectionString = ConnectionString
+            Me.fx = New DataLayer.CLS_Template(Template_Id, ConnectionString)
+            Me.Load(fx)
         End Sub
 
         Sub New(ByVal Template_Name As String)

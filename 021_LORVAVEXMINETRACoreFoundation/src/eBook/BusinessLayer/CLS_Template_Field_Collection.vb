@@ -324,6 +324,13 @@ Public Class CLS_Template_Field_Collection
 
     End Function
 
+    ''' <summary>All the fields of the template, read from the book database of the connection string.</summary>
+    Public Shared Function getTemplateFieldsFrom(ByVal TemplateId As Integer, ByVal ConnectionString As String) As CLS_Template_Field_Collection
+        Return getTemplateFields(New CLS_DOC_GRL01 With {.Cve_Doc = TemplateId, .ConnectionString = ConnectionString},
+                                 New CLS_TemplateFieldInfo With {.TemplateId = TemplateId},
+                                 New CLS_Doc_Num03 With {.Cve_Doc = TemplateId, .ConnectionString = ConnectionString})
+    End Function
+
     ''' <summary>
     ''' Recupera todos los campos que coincidan con el tipo de sección de la plantilla indicada.
     ''' </summary>
@@ -383,7 +390,7 @@ Public Class CLS_Template_Field_Collection
             'Busca los capos base
             Dim ListFieldsBase As CLS_DOC_GRL01() = CLS_DOC_GRL01.FindBy(BaseFieldToFind)
             'Busca los campos de coleccion
-            ListFields = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_DOC_CVE02().FindBy(CollecFieldToFind)
+            ListFields = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_DOC_CVE02() With {.ConnectionString = BaseFieldToFind.ConnectionString}.FindBy(CollecFieldToFind)
             'Busca los campos numericos
             Dim ListNumFields As CLS_Doc_Num03() = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_Doc_Num03.FindBy(NumFieldToFind)
 

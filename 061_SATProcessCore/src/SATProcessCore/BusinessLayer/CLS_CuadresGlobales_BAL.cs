@@ -344,8 +344,8 @@ namespace SATProcessCore.BusinessLayer
                         buttonInfo.ProgramName = CLS_ButtonInfo.eProgramName.frmDashboard.ToString();
                         buttonInfo.ProgramSectionName = CLS_ButtonInfo.eSectionProgramName.btnDashBoardsSAT.ToString();
                         buttonInfo.Prompt = "Ver faltantes.";
-                        buttonInfo.ProcessType = CLS_ButtonInfo.eType.DocumentList;
-                        buttonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.OrBusinessShotcutType;
+                        buttonInfo.ProcessType = CLS_ButtonInfo.eType.ElementoDeMinetra;
+                        buttonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Subconjunto;
                         buttonInfo.Description = "Permite ver los comprobantes que faltan por descargar.";
                         // If the subset could not be created, subsetinfo is null and this line
                         // throws; the error is then reported through the outer catch.
@@ -486,7 +486,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = MetadatosVSCFDIReport;
                 reportInfo.Description = "Compara los registros en la tabla Metadatos con los de CFDI";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
                 CLS_ReportQuestionInfo reportQuestionInfo = new CLS_ReportQuestionInfo();
@@ -534,7 +534,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = ComprobantesPendientesAImportarMetadatosReport;
                 reportInfo.Description = "Permite ver los metadatos que aún no tienen descargado sus comprobantes.";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
 
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
@@ -588,7 +588,7 @@ namespace SATProcessCore.BusinessLayer
                 dashboardInfo.Description = "Compara los registros existentes en la tabla de Metadatos con la tabla de CFDI";
                 dashboardInfo.XMLName = "Dash_MetadatosVSCFDI.xml";
                 dashboardInfo.XMLContent = Resources.Dash_MetadatosVSCFDI;
-                dashboardInfo.DashboardType = CLS_DashboardInfo.eDashboardType.XML;
+                dashboardInfo.DashboardType = CLS_DashboardInfo.eDashboardType.DashboardsDeLosModulos;
                 List<CLS_DashboardQuestionInfo> dashboardQuestions = new List<CLS_DashboardQuestionInfo>();
 
                 CLS_DashboardQuestionInfo dashboardQuestionInfo = new CLS_DashboardQuestionInfo();
@@ -690,7 +690,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = MetadatosVSCFDIReport;
                 reportInfo.Description = "Compara los registros en la tabla Metadatos con los de CFDI";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
                 CLS_ReportQuestionInfo reportQuestionInfo = new CLS_ReportQuestionInfo();
@@ -802,7 +802,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = MetadatosVSCFDIReport;
                 reportInfo.Description = "Compara los registros en la tabla Metadatos con los de CFDI";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
                 CLS_ReportQuestionInfo reportQuestionInfo = new CLS_ReportQuestionInfo();

@@ -82,7 +82,7 @@ namespace SATProcessCore.BusinessLayer
         /// mail is built, because the template values and details are read back from the stored
         /// result by execution key.
         /// </summary>
-        public void EndProcess(CLS_StartProcess_Info start_info, CLS_ResultadoProceso_Info result_info, List<string> Emails, bool AddReceivers)
+        public override void EndProcess(CLS_StartProcess_Info start_info, CLS_ResultadoProceso_Info result_info, List<string> Emails, bool AddReceivers)
         {
             try
             {
@@ -195,7 +195,7 @@ namespace SATProcessCore.BusinessLayer
                 {
                     DataRow dr1 = (DataRow)Enum1.Current;
                     CLS_Notificacion_Info Notificacion_Info = new CLS_Notificacion_BAL().GetEntityHeader(dr1);
-                    CLS_EmailTemplateInfo EmailTemplateInfo = new LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.InternalBooks.CLS_EmailTemplate().GetEmailTemplate(Notificacion_Info.EmailTemplateName);
+                    CLS_EmailTemplateInfo EmailTemplateInfo = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_EmailTemplate().GetEmailTemplate(Notificacion_Info.EmailTemplateName);
 
                     bool sendToEmail = true;
                     // A sending rule names a registered procedure, "Procedure_<rule>", and a

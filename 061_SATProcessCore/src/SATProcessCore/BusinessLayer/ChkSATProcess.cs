@@ -466,7 +466,7 @@ namespace SATProcessCore.BusinessLayer
             // or has no entry without a label, nothing is deleted.
             var options = menuBAL.FindBy(filter);
             if (options == null) return;
-            var withoutLabel = options.Where(x => string.IsNullOrWhiteSpace(x.UniqueName)).ToList();
+            var withoutLabel = options.Where(x => string.IsNullOrWhiteSpace(x.Code)).ToList();
             if (!withoutLabel.Any()) return;
             foreach (var option in withoutLabel)
             {

@@ -22,6 +22,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Guardata
             CicloDeFirmas
             Minetra = 13
+            CLS_iBookManager
+            frmDashboard
         End Enum
 
         ''' <summary>
@@ -39,6 +41,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Subconjunto
             Reportes
             SubconjuntoGridDetalle
+            CmdProcedimientos
+            btnDashBoardsSAT
         End Enum
 
         ''' <summary>

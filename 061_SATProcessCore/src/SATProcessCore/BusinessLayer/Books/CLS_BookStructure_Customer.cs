@@ -39,7 +39,7 @@ namespace SATProcessCore.BusinessLayer.Books
                     HeaderTableName = BookName,
                     DetailTableName = BookName + "DET",
                     IsForModule = true,
-                    Status = CLS_BookInfo.eStatus.TEMPLATE_ASSIGNED
+                    Status = CLS_BookInfo.eStatus.Active
                 };
 
 

@@ -13,7 +13,7 @@ using SATProcessCore.DataLayer.Permissions;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.EntityObjects.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 
 namespace SATProcessCore.BusinessLayer.Procesos

@@ -142,7 +142,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                     tempInfo.Type = "ENTRADA";
                     // The value comes from the USUARIO environment variable, so the caller never
                     // types a user name.
-                    tempInfo.EnvironmentVariable = (int)CLS_ProgramParametersInfo.eEnvironmentVariable.USUARIO;
+                    tempInfo.EnvironmentVariable = (int)LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects.CLS_EnvironmentVariables.eVariable.Usuario;
                     tempInfo.Mandatory = true;
                     tempInfo.ProcedureId = info.Id;
 
@@ -640,7 +640,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
 
                 reportInfo.Name = strName;
                 reportInfo.Description = $"Procedimiento para obtener los registros de la verificacion de cancelados";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.Personalizado;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = strQuery;
                 var lstReportQuestionInfo = new List<CLS_ReportQuestionInfo>();
 

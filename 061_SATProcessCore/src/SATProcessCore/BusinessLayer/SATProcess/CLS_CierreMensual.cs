@@ -189,7 +189,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                     else
                         message.AppendFormat("Proyecto {0}. No fue posible cerrar el mes de {1} del {2}", project_info.Id, month_string, year);
                     CLS_Bitacora bit = new CLS_Bitacora();
-                    bit.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Message, message.ToString(), "SmartEngine");
+                    bit.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Message, message.ToString(), "SmartEngine");
                 }
                 catch (Exception ex)
                 {

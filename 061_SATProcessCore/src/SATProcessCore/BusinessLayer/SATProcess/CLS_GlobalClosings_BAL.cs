@@ -56,7 +56,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
 
             reportInfo.Name = MonthsReport;
             reportInfo.Description = "Meses cerrados por proyecto";
-            reportInfo.ReportType = CLS_ReportInfo.eReportType.Personalizado;
+            reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
             reportInfo.SQLStatement = string.Format("SELECT ProjectID AS [ID PROYECTO], ProjectName AS [PROYECTO], ClosedYear AS [AÑO], ClosedMonth AS [MES], " +
                 "TotalMetadata AS [METADATOS], TotalCFDI AS [CFDI], ClosingDate AS [FECHA DE CIERRE], IsClosed AS [CERRADO] FROM {0} WHERE NUM_DOC > 0", Table.HeaderTableName);
 

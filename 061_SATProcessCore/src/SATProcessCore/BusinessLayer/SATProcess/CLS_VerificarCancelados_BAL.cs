@@ -323,7 +323,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                 str_bit.Append($"Se ejecutó la verificación de cancelados de forma autompatica: " +
                     $"ProjectId={project.Id}, ProjectName={project.Name}, " +
                     $"FechaInicial={start_date.ToString("yyyy-MM-dd HH:mm:ss")}, FechaFinal={end_date.ToString("yyyy-MM-dd HH:mm:ss")}");
-                (new CLS_Bitacora()).PushBitacora(gUsuario, CLS_BitacoraInfo.eType.VerificacionCanceladosSAT, str_bit.ToString(), "VerificacionCanceladosAuto");
+                (new CLS_Bitacora()).PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.VerificacionCanceladosSAT, str_bit.ToString(), "VerificacionCanceladosAuto");
             }
             catch (Exception ex)
             {

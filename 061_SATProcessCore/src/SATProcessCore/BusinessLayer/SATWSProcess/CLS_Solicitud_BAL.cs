@@ -122,7 +122,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 BookInfo.Description = BookName;
                 BookInfo.HeaderTableName = BookName;
                 BookInfo.DetailTableName = "SATProcessRequestDET";
-                BookInfo.Status = CLS_BookInfo.eStatus.Enabled;
+                BookInfo.Status = CLS_BookInfo.eStatus.Active;
 
                 CLS_Template BookTemplate = new CLS_Template();
                 BookTemplate.Version = TemplateVersion;

@@ -68,7 +68,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
             reportInfo.Name = GetNextStepReport;
             reportInfo.Description = "Siguiente acción de una solicitud al SAT";
-            reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+            reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
             reportInfo.SQLStatement = RutasDAL.GetScriptNextStep();
 
             List<CLS_ReportQuestionInfo> questions = new List<CLS_ReportQuestionInfo>

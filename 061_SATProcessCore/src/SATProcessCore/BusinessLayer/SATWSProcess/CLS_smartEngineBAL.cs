@@ -2274,7 +2274,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     message.AppendFormat("Error solicitud RFC={0}, Id={1}, Acción={2}, Error: {3}", SolicitudSat.RFCSolicitante,
                         SolicitudSat.IdSolicitud, ExecuteAction, errorMsg);
                     var BitacoraBAL = new CLS_Bitacora();
-                    BitacoraBAL.PushBitacora(gUsuario, CLS_BitacoraInfo.eType.Smart, message.ToString(), "SmartEngine");
+                    BitacoraBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Smart, message.ToString(), "SmartEngine");
                 }
             }
             catch (Exception e)

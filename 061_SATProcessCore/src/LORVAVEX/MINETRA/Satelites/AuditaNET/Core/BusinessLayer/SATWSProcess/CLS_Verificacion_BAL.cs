@@ -34,7 +34,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 Book.Description = BookName;
                 Book.HeaderTableName = BookName;
                 Book.DetailTableName = BookName + "DET";
-                Book.Status = CLS_BookInfo.eStatus.Enabled;
+                Book.Status = CLS_BookInfo.eStatus.Active;
                 //Plantilla
                 CLS_Template Template = new CLS_Template();
                 Template.Version = TemplateVersion;

@@ -13,6 +13,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Common.BusinessLayer;
+using CLS_Notifications_BAL = SATProcessCore.BusinessLayer.CLS_Notifications_BAL;
 using LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects;
 using SATProcessCore.EntityObjects;
 using SATProcessCore.EntityObjects.DownloadCenter;
