@@ -23,7 +23,6 @@ namespace DevExpress.Utils.Extensions { internal static class UsedNamespaceMarke
 namespace DevExpress.Utils.Frames { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Utils.Menu { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Utils.ViewInfo { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.Utils.Win { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Xpo { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.Xpo.DB.Helpers { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraBars.Docking { internal static class UsedNamespaceMarker { } }
@@ -33,7 +32,6 @@ namespace DevExpress.XtraBars.Ribbon.ViewInfo { internal static class UsedNamesp
 namespace DevExpress.XtraEditors.Base { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraEditors.ButtonPanel { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraEditors.DXErrorProvider { internal static class UsedNamespaceMarker { } }
-namespace DevExpress.XtraEditors.Popup { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraExport { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraExport.Implementation { internal static class UsedNamespaceMarker { } }
 namespace DevExpress.XtraGrid.Blending { internal static class UsedNamespaceMarker { } }

@@ -28,6 +28,8 @@ namespace ServerZeroCore
                 foreach (string column in new[] { "ClientAlias", "ClientHostName", "ClientPort", "IsMonitorable", "ServicePort", "WinUser" })
                     Columns.Add(column, typeof(string));
             }
+
+            public int Count { get { return Rows.Count; } }
         }
     }
 }

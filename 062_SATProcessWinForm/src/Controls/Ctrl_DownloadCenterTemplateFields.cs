@@ -4,7 +4,6 @@ using DevExpress.XtraEditors;
 using SATProcessCore.EntityObjects.DownloadCenter;
 using SATProcessCore.EntityObjects.Enums;
 using DevExpress.XtraEditors.Repository;
-using MinetraPresentation;
 using MinetraCore;
 
 namespace SATProcessWinForm.Controls

@@ -28,6 +28,7 @@ namespace DevExpress.XtraEditors
         protected internal override void OnPropertiesChanged()
         {
             base.OnPropertiesChanged();
+            foreach (EditorButton b in Properties.Buttons) b.Owner = this;
             if (!ShowsButtons) return;
             strip.Controls.Clear();
             foreach (EditorButton b in Properties.Buttons)

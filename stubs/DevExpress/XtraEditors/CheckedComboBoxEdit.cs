@@ -8,17 +8,20 @@ namespace DevExpress.XtraEditors
 {
     /// <summary>A text showing the checked items of Properties.Items, with a drop-down of check boxes to change
     /// them; EditValue is the checked values joined by SeparatorChar and a space.</summary>
-    public class CheckedComboBoxEdit : ButtonEdit
+    public class CheckedComboBoxEdit : ButtonEdit, DevExpress.Utils.Win.IPopupControl
     {
         readonly TextBox text = new TextBox { ReadOnly = true };
         readonly Button drop = new Button { Text = "▾", Dock = DockStyle.Right, Width = 22, FlatStyle = FlatStyle.Flat };
-        readonly CheckedListBox list = new CheckedListBox { CheckOnClick = true, BorderStyle = System.Windows.Forms.BorderStyle.None };
+        readonly CheckedListBox list = new CheckedListBoxControl { CheckOnClick = true, BorderStyle = System.Windows.Forms.BorderStyle.None };
         readonly ToolStripDropDown popup = new ToolStripDropDown { Padding = Padding.Empty };
+        readonly DevExpress.XtraEditors.Popup.PopupContainerForm popupForm;
         bool showing;
+        object valueAtPopup;
 
         public CheckedComboBoxEdit()
         {
-            var host = new ToolStripControlHost(list) { Padding = Padding.Empty, Margin = Padding.Empty, AutoSize = false };
+            popupForm = new DevExpress.XtraEditors.Popup.PopupContainerForm(list, (s, e) => popup.Close(), (s, e) => { EditValue = valueAtPopup; popup.Close(); });
+            var host = new ToolStripControlHost(popupForm) { Padding = Padding.Empty, Margin = Padding.Empty, AutoSize = false };
             popup.Items.Add(host);
             list.ItemCheck += (s, e) =>
             {
@@ -41,6 +44,9 @@ namespace DevExpress.XtraEditors
         public new RepositoryItemCheckedComboBoxEdit Properties { get { return (RepositoryItemCheckedComboBoxEdit)base.Properties; } }
 
         public event EventHandler Popup;
+
+        /// <summary>The drop-down: its list of check boxes is Controls[3].Controls[0].</summary>
+        public Form PopupWindow { get { return popupForm; } }
         public event DevExpress.XtraEditors.Controls.ClosedEventHandler Closed;
 
         string Joined()
@@ -56,8 +62,10 @@ namespace DevExpress.XtraEditors
             list.Items.Clear();
             foreach (var item in Properties.Items) list.Items.Add(item, item.CheckState == CheckState.Checked);
             showing = false;
-            list.Size = new System.Drawing.Size(Math.Max(Width, 120), Math.Min(200, Math.Max(40, list.ItemHeight * (list.Items.Count + 1))));
-            ((ToolStripControlHost)popup.Items[0]).Size = list.Size;
+            valueAtPopup = EditValue;
+            popupForm.Visible = true;
+            popupForm.Size = new System.Drawing.Size(Math.Max(Width, 160), Math.Min(200, Math.Max(40, list.ItemHeight * (list.Items.Count + 1))) + DevExpress.XtraEditors.Popup.PopupContainerForm.FooterHeight);
+            ((ToolStripControlHost)popup.Items[0]).Size = popupForm.Size;
             Popup?.Invoke(this, EventArgs.Empty);
             popup.Show(this, 0, Height);
         }

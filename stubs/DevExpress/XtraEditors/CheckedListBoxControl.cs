@@ -12,6 +12,24 @@ namespace DevExpress.XtraEditors
 
         public void UnCheckAll() { for (int i = 0; i < Items.Count; i++) SetItemChecked(i, false); }
 
+        /// <summary>Raised once an item's check has changed, with its index and new state; a handler may set the
+        /// item's CheckState back, which the list then shows.</summary>
+        public new event Controls.ItemCheckEventHandler ItemCheck;
+
+        protected override void OnItemCheck(System.Windows.Forms.ItemCheckEventArgs e)
+        {
+            base.OnItemCheck(e);
+            if (ItemCheck == null) return;
+            int index = e.Index;
+            MethodInvoker raise = () =>
+            {
+                ItemCheck?.Invoke(this, new Controls.ItemCheckEventArgs(index, GetItemCheckState(index)));
+                var item = Items[index] as Controls.CheckedListBoxItem;
+                if (item != null && item.CheckState != GetItemCheckState(index)) SetItemCheckState(index, item.CheckState);
+            };
+            if (IsHandleCreated) BeginInvoke(raise); else raise();
+        }
+
         /// <summary>The item at an index, as a CheckedListBoxItem with its check state.</summary>
         public object GetItem(int index)
         {

@@ -16,6 +16,6 @@ namespace DevExpress.XtraEditors
         public int ImageIndex { get { return imageIndex; } set { imageIndex = value; Changed?.Invoke(); } }
         public ImageLocation Location { get; set; }
         public ImageAlignToText ImageToTextAlignment { get; set; }
-        public string ImageUri { get; set; }
+        public DevExpress.Utils.DxImageUri ImageUri { get; set; } = new DevExpress.Utils.DxImageUri();
     }
 }

@@ -10,6 +10,13 @@ namespace DevExpress.XtraWizard
 
         public event WizardPageValidatingEventHandler PageValidating;
 
+        /// <summary>Raised when the page is first shown.</summary>
+        public event System.EventHandler PageInit;
+
+        internal bool Initialized { get; set; }
+
+        internal void RaisePageInit() { PageInit?.Invoke(this, System.EventArgs.Empty); }
+
         /// <summary>Asks the PageValidating handlers whether the wizard may leave this page.</summary>
         internal bool Validate(Direction direction)
         {

@@ -23,7 +23,12 @@ namespace DevExpress.XtraWizard
             Controls.Add(buttons);
             Controls.Add(title);
             back.Click += (s, e) => Move(-1);
-            next.Click += (s, e) => Move(1);
+            next.Click += (s, e) =>
+            {
+                var args = new WizardCommandButtonClickEventArgs(selected);
+                NextClick?.Invoke(this, args);
+                if (!args.Handled && !args.Cancel) Move(1);
+            };
             finish.Click += (s, e) =>
             {
                 if (selected != null && !selected.Validate(Direction.Forward)) return;
@@ -38,7 +43,15 @@ namespace DevExpress.XtraWizard
         public BaseWizardPage SelectedPage
         {
             get { return selected; }
-            set { selected = value; ShowPage(); SelectedPageChanged?.Invoke(this, EventArgs.Empty); }
+            set
+            {
+                if (value == selected) return;
+                int from = pages.IndexOf(selected), to = pages.IndexOf(value);
+                var changing = new WizardPageChangingEventArgs(selected, value, to < from ? Direction.Backward : Direction.Forward);
+                SelectedPageChanging?.Invoke(this, changing);
+                if (changing.Cancel) return;
+                selected = value; ShowPage(); SelectedPageChanged?.Invoke(this, EventArgs.Empty);
+            }
         }
 
         internal int SelectedPageIndex { get { return pages.IndexOf(selected); } set { if (value >= 0 && value < pages.Count) SelectedPage = pages[value]; } }
@@ -46,6 +59,8 @@ namespace DevExpress.XtraWizard
         public event CancelEventHandler FinishClick;
         internal event CancelEventHandler CancelClick;
         public event EventHandler SelectedPageChanged;
+        public event WizardPageChangingEventHandler SelectedPageChanging;
+        public event WizardCommandButtonClickEventHandler NextClick;
 
         void Move(int step)
         {
@@ -66,6 +81,7 @@ namespace DevExpress.XtraWizard
             }
             if (selected != null)
             {
+                if (!selected.Initialized) { selected.Initialized = true; selected.RaisePageInit(); }
                 selected.BringToFront();
                 title.Text = selected.Text + (string.IsNullOrEmpty(selected.DescriptionText) ? "" : Environment.NewLine + selected.DescriptionText);
             }

@@ -56,6 +56,7 @@ Public Class CLS_EstuderConfigurationInfo
         Public Const OptionTypeId As String = "OptionTypeId"
 
         Public Const UserName As String = "UserName"
+        Public Const SendStatistics As String = "SendStatistics"
     End Class
 
     Public Property OptionTypeId As Integer
@@ -113,5 +114,7 @@ Public Class CLS_EstuderConfigurationInfo
     Public Property IsTraining() As Boolean
     Public Property LastProductionProjectId() As Integer
     Public Property UserName As String
+    ''' <summary>Whether the download service sends its usage statistics (set by its installation wizard).</summary>
+    Public Property SendStatistics As Boolean
 End Class
 End Namespace

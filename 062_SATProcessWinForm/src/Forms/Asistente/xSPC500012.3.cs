@@ -20,11 +20,9 @@ namespace SATProcessWinForm.Forms.Asistente
     using SATProcessCore.DataLayer.Permissions;
     using SATProcessCore.EntityObjects;
     using SATProcessCore.EntityObjects.Configuration.Service;
-    using SATProcessCore.EntityObjects.Databases;
     using SATProcessCore.EntityObjects.DownloadCenter;
     using SATProcessCore.EntityObjects.Enums;
     using SATProcessCore.EntityObjects.Permissions;
-    using SATProcessWinForm.Forms.Administracion;
     using ServerZeroCore.EntityObjects;
     using System;
     using System.Collections.Generic;

@@ -1,5 +1,3 @@
-using LORVAVEX.MINETRA.Rules;
-using LORVAVEX.MINETRA.Presentation;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -16,8 +16,6 @@ using DevExpress.XtraGrid.Views.Grid.ViewInfo;
 using DevExpress.XtraLayout;
 using DevExpress.XtraWizard;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinForms.BackgroundTask;
-using LORVAVEX.MINETRA.WinForms.Forms.Estuder.DigitalProcedures;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
 using static LORVAVEX.EVRERA.GLOBAL;
@@ -33,7 +31,6 @@ using SATProcessCore.EntityObjects.Permissions;
 using SATProcessWinForm.Forms.Permisos;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
-using LORVAVEX.MINETRA.WinControls.Services;
 using System.Threading.Tasks;
 
 namespace SATProcessWinForm.Forms.Asistente
@@ -178,7 +175,7 @@ namespace SATProcessWinForm.Forms.Asistente
                 FormNameBarStaticItem.Caption = this.Name;
                 _CallBack = new CLS_BackgroundCallBack();
                 _CallBack.GralCallBack += _CallBack_GralCallBack;
-                _Splash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.Movie, DevExpress.Utils.HorzAlignment.Far);
+                _Splash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.LoadingImage, DevExpress.Utils.HorzAlignment.Far);
 
                 ConfigurationBAL = new CLS_Configuration_BAL();
                 // LoadFromFile may return null, for example on a first install. An empty

@@ -18,7 +18,6 @@ using DevExpress.XtraLayout;
 using DevExpress.XtraLayout.Utils;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.WinForms;
@@ -26,18 +25,13 @@ using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
 using SATProcessCore.BusinessLayer.Configuration.Service;
 using SATProcessCore.BusinessLayer.DownloadCenter;
-using SATProcessCore.BusinessLayer.DownloadCenter.Calculations;
 using SATProcessCore.BusinessLayer.DownloadCenter.Interfaces;
 using SATProcessCore.BusinessLayer.Historics;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.EntityObjects.DownloadCenter;
-using SATProcessCore.EntityObjects.DownloadCenter.Calculations;
 using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Permissions;
-using SATProcessCore.EntityObjects.SatCatalogs;
 using SATProcessCore.Global;
-using SATProcessCore.Interfaces.Permissions;
-using SATProcessWinForm.Forms.Maintenance;
 using ServerZeroCore.EntityObjects;
 using ServerZeroCore.Global;
 using ePeriodicidad = ServerZeroCore.Global.Enumeradores.ePeriodicidad;
@@ -164,7 +158,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 StandardSchedulingDocument = new CLS_StandardSchedulingDocument(new CLS_SchedulingDocument_BAL(ProjectPermission.ProjectConfig.CentralConnectionString), new CLS_SchedulingCompanies_BAL(ProjectPermission.ProjectConfig.CentralConnectionString), ProjectPermission.ProjectConfig.CentralConnectionString);
                 RequiredModules = new CLS_RequiredModules_BAL(ProjectPermission.ProjectConfig.CentralConnectionString);
                 //Declaramos el control a usar para la ventana de espera.
-                loadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.Default, HorzAlignment.Center);
+                loadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.LoadingImage, HorzAlignment.Center);
 
                 //Settings defined for the Weekly Rule
                 radioGroup1.Properties.Items[0].Value = ePeriodicidad.Diario;
@@ -630,7 +624,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 case "SHOW_LOADING":
                     loadingSplash.SetCaption(e.Response.MssgGral);
                     loadingSplash.SetDescription(e.Response.MssgDet);
-                    loadingSplash.Show();
+                    loadingSplash.Show(e.Response.MssgGral, e.Response.MssgDet);
                     break;
                 case "HIDE_LOADING":
                     loadingSplash.Hide();

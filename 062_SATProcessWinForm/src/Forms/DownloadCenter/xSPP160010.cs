@@ -1,22 +1,17 @@
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Grid;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.BalMetadataEBook.Posesion;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Control_General;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Systema;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
 using static LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.SFF.Info;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.DownloadCenter.Interfaces;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.DataLayer.Permissions;
 using SATProcessCore.EntityObjects.DownloadCenter;
 using SATProcessCore.EntityObjects.Permissions;
-using SATProcessWinForm.Forms.DownloadCenter.Enums;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -62,12 +57,12 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 if (ProjectPermission == null)
                 {
                     IPermissions permissions = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance(CLS_ProjectPermissionFactory_BAL.eSourceData.Service);
-                    ProjectPermission = permissions.GetByUserInitials(GLOBAL.gUsuario.Iniciales, "");
+                    ProjectPermission = permissions.GetByUserInitials(gUsuario.Iniciales, "");
                 }
 
                 CallBack = new CLS_BackgroundCallBack();
                 CallBack.GralCallBack += CallBack_GralCallBack;
-                loadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.WaitCircule, DevExpress.Utils.HorzAlignment.Center);
+                loadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.LoadingImage, DevExpress.Utils.HorzAlignment.Center);
             }
             catch (Exception ex)
             {
@@ -104,7 +99,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                     {
                         loadingSplash.SetCaption(e.Response.MssgGral);
                         loadingSplash.SetDescription(e.Response.MssgDet);
-                        loadingSplash.Show();
+                        loadingSplash.Show(e.Response.MssgGral, e.Response.MssgDet);
                         break;
                     }
                 case "HIDE_LOADING":

@@ -214,7 +214,7 @@ namespace SATProcessWinForm.Forms.SATWSProcess
                     dr["Fecha"] = solicitudinfo.FechaSolicitud;
                     dr["Resultado"] = solicitudinfo.CodEstatus;
                     dr["Estatus"] = solicitudinfo.EstatusAuditaNET.ToString();
-                    dr["Accion"] = Acciones.Nueva.ToString();
+                    dr["Accion"] = Acciones.Dividir.ToString();
                     // A request completed with no control rows is shown as one attempt.
                     dr["Intentos"] = 1;
                     dr["Mensaje"] = "La solicitud se completo correctamente";
@@ -366,7 +366,7 @@ namespace SATProcessWinForm.Forms.SATWSProcess
                     case (int)Status.Importando:
                         descripcion = "(Importando)";
                         break;
-                    case (int)Status.EsperaDeDescarga:
+                    case (int)Status.EsperaDescarga:
                         descripcion = "(Espera Descarga)";
                         break;
                     case (int)Status.Importada:
@@ -387,7 +387,7 @@ namespace SATProcessWinForm.Forms.SATWSProcess
                     case (int)Status.Recuperando:
                         descripcion = "(Recuperando)";
                         break;
-                    case (int)Status.EsperaDeRecuperacion:
+                    case (int)Status.EsperaRecuperacion:
                         descripcion = "(Espera Recuperacion)";
                         break;
                     case (int)Status.RecuperacionFallida:
@@ -405,13 +405,13 @@ namespace SATProcessWinForm.Forms.SATWSProcess
                     case (int)Status.NoLogrado:
                         descripcion = "(No Logrado)";
                         break;
-                    case (int)Status.SolictudNueva:
+                    case (int)Status.Dividida:
                         descripcion = "(Solictud Nueva)";
                         break;
                     case (int)Status.Desconocido:
                         descripcion = "(Desconocido)";
                         break;
-                    case (int)Status.EnCola:
+                    case (int)Status.EnColaDescarga:
                         descripcion = "(En cola)";
                         break;
                     case (int)Status.PorDescargar:
@@ -435,16 +435,16 @@ namespace SATProcessWinForm.Forms.SATWSProcess
                     case (int)Status.DetenidoPorSAT:
                         descripcion = "(Detenido Por SAT)";
                         break;
-                    case (int)Status.ExtraccionDetenido:
+                    case (int)Status.ExtraccionDetenidaPorEntorno:
                         descripcion = "(Extraccion Detenido)";
                         break;
-                    case (int)Status.PaqueteIncompleto:
+                    case (int)Status.PaqueteIcompleto:
                         descripcion = "(Paquete Incompleto)";
                         break;
-                    case (int)Status.ImportacionDetenida:
+                    case (int)Status.ImportacionDetenidaPorEntorno:
                         descripcion = "(Importacion Detenida)";
                         break;
-                    case (int)Status.Finalizando:
+                    case (int)Status.aFinalizar:
                         descripcion = "(Finalizando)";
                         break;
                 };

@@ -39,6 +39,12 @@ namespace DevExpress.XtraEditors.Controls
         }
 
         public int Width { get; set; } = -1;
+
+        /// <summary>The editor showing the button.</summary>
+        internal ButtonEdit Owner { get; set; }
+
+        /// <summary>Clicks the button: raises its editor's ButtonClick.</summary>
+        public void PerformClick() { if (Owner != null) Owner.PerformClick(this); }
         internal bool IsLeft { get; set; }
         public EditorButtonImageOptions ImageOptions { get; private set; } = new EditorButtonImageOptions();
         public DevExpress.Utils.SuperToolTip SuperTip { get; set; }

@@ -34,6 +34,11 @@ namespace SATProcessCore.EntityObjects.Enums
         EdoCtaAntYAut = 25,
         AuxiliarAnticipoNoAutorizado = 26,
         AuxiliarGastoNoAutorizado = 27,
-        SolicitudesCFDI = 28
+        SolicitudesCFDI = 28,
+        // documents the download center form (SATProcessWinForm's xSPP120010) lays out with download parameters
+        CD_CSDS = 29,
+        CD_OPINION_CUMPLIMIENTO_32D = 30,
+        CD_ACUSERECIBO = 31,
+        CD_INVALID_CFDI = 32
     }
 }

@@ -156,6 +156,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public event RowCellCustomDrawEventHandler CustomDrawCell;
         public event RowClickEventHandler RowClick;
         public event CustomMasterRowEventHandler MasterRowExpanded;
+        public event MasterRowGetRelationNameEventHandler MasterRowGetRelationDisplayCaption;
 
         internal void RaiseRowClick(MouseEventArgs e, int rowHandle) { RowClick?.Invoke(this, new RowClickEventArgs(e, rowHandle)); }
         public event RowCellStyleEventHandler RowCellStyle;
@@ -174,8 +175,9 @@ namespace DevExpress.XtraGrid.Views.Grid
         public string NewItemRowText { get; set; }
         public Rectangle CustomizationFormBounds { get; set; }
 
-        /// <summary>Rows are not grouped in the stand-in, so there are no groups to expand or count.</summary>
-        public int GroupCount { get { return 0; } }
+        /// <summary>Rows are not grouped in the stand-in, so there are no groups to expand or count (a
+        /// number of grouped columns set by a designer is not applied).</summary>
+        public int GroupCount { get { return 0; } set { } }
         public void ExpandAllGroups() { }
         public void CollapseAllGroups() { }
 

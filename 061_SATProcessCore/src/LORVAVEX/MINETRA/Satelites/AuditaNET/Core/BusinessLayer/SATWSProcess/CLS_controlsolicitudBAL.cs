@@ -70,6 +70,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             return ControlSolicitudDAL.GetLastControlSolicitud(idSolicitudUsuario, idSolicitudSAT);
         }
 
+        public System.Data.DataTable GetHistoryControlByIdSolicitud(string idSolicitud)
+        {
+            return ControlSolicitudDAL.GetHistoryControlByIdSolicitud(idSolicitud);
+        }
+
         public List<CLS_controlsolicitudInfo> GetAllByIdSolicitud(string idSolicitud)
         {
             return ControlSolicitudDAL.GetAllByIdSolicitud(idSolicitud);
