@@ -6,11 +6,12 @@ Namespace BusinessLayer
     ''' </summary>
     Public Class CLS_Image
 
-        Public Shared Function ConvertImageToByteArray(ImageToConvert As System.Drawing.Image, FormatOfImage As System.Drawing.Imaging.ImageFormat) As Byte()
+        Public Shared Function ConvertImageToByteArray(ImageToConvert As System.Drawing.Image, Optional FormatOfImage As System.Drawing.Imaging.ImageFormat = Nothing) As Byte()
             Dim Resultado As Byte() = Nothing
             Try
                 Using ms As New IO.MemoryStream()
-                    ImageToConvert.Save(ms, FormatOfImage)
+                    ' Without a format (the callers that store menu and button images) the image is kept as PNG.
+                    ImageToConvert.Save(ms, If(FormatOfImage, System.Drawing.Imaging.ImageFormat.Png))
                     Resultado = ms.ToArray()
                 End Using
             Catch ex As Exception

@@ -11,6 +11,8 @@ namespace DevExpress.XtraEditors
 
         internal FormIconOptions(Form owner) { this.owner = owner; }
 
-        public Icon Icon { get { return owner.Icon; } set { owner.Icon = value; } }
+        public Icon Icon { get { return owner.Icon; } set { if (value != null) owner.Icon = value; } }
+        public bool ShowIcon { get { return owner.ShowIcon; } set { owner.ShowIcon = value; } }
+        public Image LargeImage { get; set; }
     }
 }

@@ -56,6 +56,7 @@ Public Class CLS_EstuderConfigurationInfo
         Public Const OptionTypeId As String = "OptionTypeId"
 
         Public Const UserName As String = "UserName"
+        Public Const SendStatistics As String = "SendStatistics"
     End Class
 
     Public Property OptionTypeId As Integer
@@ -116,5 +117,7 @@ Public Class CLS_EstuderConfigurationInfo
     ''' <summary>Culture name (e.g. es-MX) and skin that the program applies through GLOBAL.Customization.</summary>
     Public Property CultureFormat As String
     Public Property Theme As String
+    ''' <summary>Whether the download service sends its usage statistics (set by its installation wizard).</summary>
+    Public Property SendStatistics As Boolean
 End Class
 End Namespace

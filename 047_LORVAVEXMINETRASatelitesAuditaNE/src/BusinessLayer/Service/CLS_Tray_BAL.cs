@@ -3,7 +3,10 @@ using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global;
-using LORVAVEX.EVRERA.GLOBAL;
+#if SATPROCESSCORE
+using SATProcessCore.Global;
+#endif
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 {

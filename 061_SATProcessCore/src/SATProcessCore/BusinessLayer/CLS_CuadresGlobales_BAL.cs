@@ -8,7 +8,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.Properties;
@@ -17,6 +17,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
+using CLS_HELP = LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_HELP;
 
 namespace SATProcessCore.BusinessLayer
 {
@@ -343,8 +344,8 @@ namespace SATProcessCore.BusinessLayer
                         buttonInfo.ProgramName = CLS_ButtonInfo.eProgramName.frmDashboard.ToString();
                         buttonInfo.ProgramSectionName = CLS_ButtonInfo.eSectionProgramName.btnDashBoardsSAT.ToString();
                         buttonInfo.Prompt = "Ver faltantes.";
-                        buttonInfo.ProcessType = CLS_ButtonInfo.eType.DocumentList;
-                        buttonInfo.ConsoftOptionType = CLS_OptionTypeInfo.eConsoftElement.OrBusinessShotcutType;
+                        buttonInfo.ProcessType = CLS_ButtonInfo.eType.ElementoDeMinetra;
+                        buttonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Subconjunto;
                         buttonInfo.Description = "Permite ver los comprobantes que faltan por descargar.";
                         // If the subset could not be created, subsetinfo is null and this line
                         // throws; the error is then reported through the outer catch.
@@ -353,7 +354,7 @@ namespace SATProcessCore.BusinessLayer
                         // These parameters pass the year and month selected on the dashboard into
                         // the subset report's first and second filters. The order must match the
                         // @ANIO then @MES questions of the pending-invoices report.
-                        buttonInfo.ConsoftParameters = "FILTER_PARM01=&ANIO;FILTER_PARM02=&NUMEROMES";
+                        buttonInfo.MinetraParameters = "FILTER_PARM01=&ANIO;FILTER_PARM02=&NUMEROMES";
                         buttonInfo.Enabled = true;
                         // The icon path is relative to the working directory. The icon is set only
                         // when the file is actually there, so a missing image just leaves the
@@ -485,7 +486,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = MetadatosVSCFDIReport;
                 reportInfo.Description = "Compara los registros en la tabla Metadatos con los de CFDI";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
                 CLS_ReportQuestionInfo reportQuestionInfo = new CLS_ReportQuestionInfo();
@@ -533,7 +534,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = ComprobantesPendientesAImportarMetadatosReport;
                 reportInfo.Description = "Permite ver los metadatos que aún no tienen descargado sus comprobantes.";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
 
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
@@ -587,7 +588,7 @@ namespace SATProcessCore.BusinessLayer
                 dashboardInfo.Description = "Compara los registros existentes en la tabla de Metadatos con la tabla de CFDI";
                 dashboardInfo.XMLName = "Dash_MetadatosVSCFDI.xml";
                 dashboardInfo.XMLContent = Resources.Dash_MetadatosVSCFDI;
-                dashboardInfo.DashboardType = CLS_DashboardInfo.eDashboardType.XML;
+                dashboardInfo.DashboardType = CLS_DashboardInfo.eDashboardType.DashboardsDeLosModulos;
                 List<CLS_DashboardQuestionInfo> dashboardQuestions = new List<CLS_DashboardQuestionInfo>();
 
                 CLS_DashboardQuestionInfo dashboardQuestionInfo = new CLS_DashboardQuestionInfo();
@@ -689,7 +690,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = MetadatosVSCFDIReport;
                 reportInfo.Description = "Compara los registros en la tabla Metadatos con los de CFDI";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
                 CLS_ReportQuestionInfo reportQuestionInfo = new CLS_ReportQuestionInfo();
@@ -801,7 +802,7 @@ namespace SATProcessCore.BusinessLayer
 
                 reportInfo.Name = MetadatosVSCFDIReport;
                 reportInfo.Description = "Compara los registros en la tabla Metadatos con los de CFDI";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = SQLMetadatosVSCFDI;
                 List<CLS_ReportQuestionInfo> reportQuestions = new List<CLS_ReportQuestionInfo>();
                 CLS_ReportQuestionInfo reportQuestionInfo = new CLS_ReportQuestionInfo();

@@ -6,7 +6,7 @@ namespace SATProcessCore.BusinessLayer
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
     using LORVAVEX.EVRERA.DataAccess;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using SATProcessCore.BusinessLayer.Books;
     using SATProcessCore.BusinessLayer.DownloadCenter;
     using SATProcessCore.BusinessLayer.Historics;
@@ -423,7 +423,7 @@ namespace SATProcessCore.BusinessLayer
                 query.AppendLine("END");
 
                 // Runs with the system connection string and a 120-second timeout.
-                SqlHelper.ExecuteNonQuery(query.ToString(), GLOBAL.CONFIG.SystemConnectionString, 120);
+                SqlHelper.ExecuteNonQuery(query.ToString(), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 120);
             }
             catch (Exception)
             {
@@ -466,7 +466,7 @@ namespace SATProcessCore.BusinessLayer
             // or has no entry without a label, nothing is deleted.
             var options = menuBAL.FindBy(filter);
             if (options == null) return;
-            var withoutLabel = options.Where(x => string.IsNullOrWhiteSpace(x.UniqueName)).ToList();
+            var withoutLabel = options.Where(x => string.IsNullOrWhiteSpace(x.Code)).ToList();
             if (!withoutLabel.Any()) return;
             foreach (var option in withoutLabel)
             {

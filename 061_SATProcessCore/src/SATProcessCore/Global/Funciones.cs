@@ -13,7 +13,6 @@ using System.Xml;
 
 using SATProcessCore.DataLayer;
 using SATProcessCore.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using ServerZeroCore.BusinessLayer;
 using SATProcessCore.ProductsService;
@@ -23,14 +22,10 @@ using SATProcessCore.Exceptions.Errors;
 using Newtonsoft.Json;
 using System.Net.NetworkInformation;
 using SATProcessCore.BusinessLayer.Service;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
-using SATDownloaderCore.Entidades;
-using SATDownloaderCore.Helpers;
-using SATDownloaderCore.Web.Services.PortalFacturacion;
-using SATProcessCore.EntityObjects.FielDownloader;
 
 namespace SATProcessCore.Global
 {
@@ -49,6 +44,14 @@ namespace SATProcessCore.Global
         /// </summary>
         [ThreadStatic]
         private static bool writingEventLog;
+
+        /// <summary>
+        /// Description attribute of an enum value (its name when it has none).
+        /// </summary>
+        public static string GetEnumDescription(this Enum value)
+        {
+            return LORVAVEX.EVRERA.Funciones.GetEnumDescription(value);
+        }
 
         public static string GenerateId()
         {

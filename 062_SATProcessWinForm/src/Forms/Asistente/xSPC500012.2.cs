@@ -25,10 +25,12 @@ using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.Global;
 using SATProcessWinForm.Clasess.Customers;
 using SATProcessWinForm.Classes;
+using LORVAVEX.MINETRA.WinForms.Chk_Net.Classes;
 using SATProcessWinForm.Forms.DownloadCenter;
 using SATProcessWinForm.Forms.Volumenes;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
+using Funciones = SATProcessCore.Global.Funciones;
 
 namespace SATProcessWinForm.Forms.Asistente
 {
@@ -88,9 +90,9 @@ namespace SATProcessWinForm.Forms.Asistente
                         {
                             Automatic = true,
                             Manual = false,
-                            ExecutionType = eExecutionType.Automatica,
+                            ExecutionType = eExecutionType.RECURRENTE,
                             DocumentKey = item.DocumentKey,
-                            Status = eStatus.Pendiente,
+                            Status = eStatus.TOSTART,
                             Result = string.Empty
                         };
 
@@ -113,7 +115,7 @@ namespace SATProcessWinForm.Forms.Asistente
                                 {
                                     CompanyId = project.Id,
                                     Company = project.Name,
-                                    Status = eStatus.Pendiente
+                                    Status = eStatus.TOSTART
                                 };
                                 
                                 // Each project is read through its own connection string only to

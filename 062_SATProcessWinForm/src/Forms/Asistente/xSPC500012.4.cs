@@ -1,10 +1,8 @@
-using LORVAVEX.MINETRA.Rules;
-using LORVAVEX.MINETRA.Presentation;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.BusinessLayer.Permissions;
@@ -142,7 +140,7 @@ namespace SATProcessWinForm.Forms.Asistente
             }
 
             //lista de proyectos conectados a la central
-            List<SATProcessCore.SATProcessWS.CLS_ProjectConfiguration_Info> infoProjects = ws.SATProcessWS.GetProjects(projectId, false);
+            List<SATProcessCore.SATProcessWS.CLS_ProjectConfiguration_Info> infoProjects = ws.SATProcessWS.GetProjects(projectId, false)?.ToList();
             // A project that GetProjectFromSys cannot find is skipped without error.
             foreach (Project project in projects)
             {

@@ -18,7 +18,6 @@ using DevExpress.XtraLayout;
 using DevExpress.XtraLayout.Utils;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.WinForms;
@@ -26,18 +25,13 @@ using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
 using SATProcessCore.BusinessLayer.Configuration.Service;
 using SATProcessCore.BusinessLayer.DownloadCenter;
-using SATProcessCore.BusinessLayer.DownloadCenter.Calculations;
 using SATProcessCore.BusinessLayer.DownloadCenter.Interfaces;
 using SATProcessCore.BusinessLayer.Historics;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.EntityObjects.DownloadCenter;
-using SATProcessCore.EntityObjects.DownloadCenter.Calculations;
 using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Permissions;
-using SATProcessCore.EntityObjects.SatCatalogs;
 using SATProcessCore.Global;
-using SATProcessCore.Interfaces.Permissions;
-using SATProcessWinForm.Forms.Maintenance;
 using ServerZeroCore.EntityObjects;
 using ServerZeroCore.Global;
 using ePeriodicidad = ServerZeroCore.Global.Enumeradores.ePeriodicidad;
@@ -45,6 +39,7 @@ using eReglasMensuales = ServerZeroCore.Global.Enumeradores.eReglasMensuales;
 using eExecutionType = SATProcessCore.EntityObjects.Enums.DownloadCenter.eExecutionType;
 using eStatus = SATProcessCore.EntityObjects.Enums.DownloadCenter.eStatus;
 using eProcessAs = SATProcessCore.EntityObjects.Enums.DownloadCenter.eProcessAs;
+using Funciones = SATProcessCore.Global.Funciones;
 
 namespace SATProcessWinForm.Forms.DownloadCenter
 {
@@ -163,7 +158,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 StandardSchedulingDocument = new CLS_StandardSchedulingDocument(new CLS_SchedulingDocument_BAL(ProjectPermission.ProjectConfig.CentralConnectionString), new CLS_SchedulingCompanies_BAL(ProjectPermission.ProjectConfig.CentralConnectionString), ProjectPermission.ProjectConfig.CentralConnectionString);
                 RequiredModules = new CLS_RequiredModules_BAL(ProjectPermission.ProjectConfig.CentralConnectionString);
                 //Declaramos el control a usar para la ventana de espera.
-                loadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.Default, HorzAlignment.Center);
+                loadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.LoadingImage, HorzAlignment.Center);
 
                 //Settings defined for the Weekly Rule
                 radioGroup1.Properties.Items[0].Value = ePeriodicidad.Diario;
@@ -629,7 +624,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 case "SHOW_LOADING":
                     loadingSplash.SetCaption(e.Response.MssgGral);
                     loadingSplash.SetDescription(e.Response.MssgDet);
-                    loadingSplash.Show();
+                    loadingSplash.Show(e.Response.MssgGral, e.Response.MssgDet);
                     break;
                 case "HIDE_LOADING":
                     loadingSplash.Hide();
@@ -802,9 +797,9 @@ namespace SATProcessWinForm.Forms.DownloadCenter
             // for either download type.
             SchedulingDocumentInfo.Automatic = DownloadTypeComboBoxEdit.Text.Equals("Recurrente");
             SchedulingDocumentInfo.Manual = DownloadTypeComboBoxEdit.Text.Equals("Única");
-            SchedulingDocumentInfo.ExecutionType = DownloadTypeComboBoxEdit.Text.Equals("Recurrente") ? eExecutionType.Recurrent : eExecutionType.OneTime;
+            SchedulingDocumentInfo.ExecutionType = DownloadTypeComboBoxEdit.Text.Equals("Recurrente") ? eExecutionType.RECURRENTE : eExecutionType.UNICA;
             SchedulingDocumentInfo.DocumentKey = DocumentTypeInfo.DocumentKey;
-            SchedulingDocumentInfo.Status = eStatus.Active;
+            SchedulingDocumentInfo.Status = eStatus.TOSTART;
             SchedulingDocumentInfo.Result = string.Empty;
 
             List<object> Projects = CompanyComboBoxEdit.Properties.Items.GetCheckedValues();
@@ -820,7 +815,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                     {
                         CompanyId = ProjectInfo.Id,
                         Company = ProjectInfo.Name,
-                        Status = eStatus.Active
+                        Status = eStatus.TOSTART
                     };
                     CLS_CompaniaBAL CompaniaBAL = new CLS_CompaniaBAL()
                     {
@@ -1116,7 +1111,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 });
                 // The default is a plain download. It is replaced below only for metadata with the
                 // missing-CFDI option checked.
-                SchedulingDocumentInfo.ProcessAs = eProcessAs.Descargar;
+                SchedulingDocumentInfo.ProcessAs = eProcessAs.ORDINARIA;
                 
                 CLS_DownloadCenterTemplateFields_Info CLS_DownloadCenterTemplateFields_Info = ctrl_DownloadCenterTemplateFields1.GetDownloadCenterTemplateFields(DocumentTypeInfo.DocumentKey);
                 DateTime initialDate = CLS_DownloadCenterTemplateFields_Info.FechaInicial;
@@ -1139,11 +1134,11 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                     int MonthDays = DateTime.DaysInMonth(initialDate.Year, initialDate.Month);
                     // A full month counts as complete only if it also ends before the end of
                     // today, that is before today at 23:59:59. The current, unfinished month
-                    // therefore always goes to Revisar.
+                    // therefore always goes to REPASO_ESPECIAL.
                     bool IsCompleteMonth = CustomDays == MonthDays && EndDate < Now.Date.AddDays(1).AddSeconds(-1);
                     // With the missing-CFDI option on, a complete past month downloads from the
                     // list of missing documents. Any other range is only reviewed.
-                    SchedulingDocumentInfo.ProcessAs = IsCompleteMonth ? eProcessAs.DescargardeListadeFaltantes : eProcessAs.Revisar;
+                    SchedulingDocumentInfo.ProcessAs = IsCompleteMonth ? eProcessAs.REPASO_MENSUAL : eProcessAs.REPASO_ESPECIAL;
                 }
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
@@ -1229,11 +1224,11 @@ namespace SATProcessWinForm.Forms.DownloadCenter
 
                 // The document and every company are marked in process before saving, so the saved
                 // record already shows the run as started.
-                SchedulingDocumentInfo.Status = eStatus.InProcess;
+                SchedulingDocumentInfo.Status = eStatus.INPROGRESS;
                 foreach (CLS_SchedulingCompanies_Info CompanyInfo in SchedulingDocumentInfo.Companies)
                 {
                     CompanyInfo.StartDate = DateTime.Now;
-                    CompanyInfo.Status = eStatus.InProcess;
+                    CompanyInfo.Status = eStatus.INPROGRESS;
                 }
                 //Guadar solicitud de descarga.
                 int SchedulingDocumentID = StandardSchedulingDocument.SaveSchedulingDocument(SchedulingDocumentInfo);

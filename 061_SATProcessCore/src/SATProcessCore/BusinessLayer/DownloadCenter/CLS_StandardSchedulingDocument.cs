@@ -7,12 +7,10 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA;
 using ServerZeroCore.EntityObjects;
 using SATProcessCore.BusinessLayer.Configuration.Service;
-using SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.DataLayer.Permissions;
 using SATProcessCore.EntityObjects.Configuration.Service;
 using SATProcessCore.EntityObjects.DownloadCenter;
-using SATProcessCore.EntityObjects.DownloadCenter.Calculations;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.EntityObjects.SATProcess;
@@ -26,6 +24,7 @@ using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProces
 using static SATProcessCore.Global.Funciones;
 using CLS_Repaso_BAL = SATProcessCore.BusinessLayer.SATWSProcess.CLS_Repaso_BAL;
 using CLS_Repaso_Info = SATProcessCore.EntityObjects.SATWSProcess.CLS_Repaso_Info;
+using SATProcessCore.BusinessLayer.DownloadCenter.DocumentsTypes;
 namespace SATProcessCore.BusinessLayer.DownloadCenter
 {
     public class CLS_StandardSchedulingDocument
@@ -1459,9 +1458,9 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
                     }
                     IPermissions Permissions = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance((CLS_ProjectPermissionFactory_BAL.eSourceData)configurationInfo.SourceData);
                     ProjectPermission permissionInfo = null;
-                    if (!string.IsNullOrWhiteSpace(configurationInfo.ConsoftUserInitials))
+                    if (!string.IsNullOrWhiteSpace(configurationInfo.MinetraUserInitials))
                     {
-                        permissionInfo = Permissions.GetByUserInitials(configurationInfo.ConsoftUserInitials);
+                        permissionInfo = Permissions.GetByUserInitials(configurationInfo.MinetraUserInitials);
                     }
                     StringBuilder companies = new StringBuilder();
                     // This empty table fixes the column schema that the log tables merge into. The

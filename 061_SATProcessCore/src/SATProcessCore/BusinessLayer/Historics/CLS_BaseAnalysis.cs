@@ -8,7 +8,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
+using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global.Authorization;
 using SATProcessCore.BusinessLayer.Configuration.Historics;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.BusinessLayer.Service;
@@ -16,9 +16,9 @@ using SATProcessCore.EntityObjects;
 using SATProcessCore.EntityObjects.Configuration.Historics;
 using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Enums.Historics;
-using SATProcessCore.EntityObjects.Enums.SolicitudSAT;
+using static SATProcessCore.EntityObjects.Enums.SolicitudSAT;
 using SATProcessCore.EntityObjects.Historics;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace SATProcessCore.BusinessLayer.Historics
 {
@@ -550,7 +550,7 @@ namespace SATProcessCore.BusinessLayer.Historics
                             BillingDate = Convert.ToDateTime(drMissingEmitedUuids["FechaEmision"]),
                             CertificationDate = Convert.ToDateTime(drMissingEmitedUuids["FechaCertificacionSAT"]),
                             Total = Convert.ToDouble(drMissingEmitedUuids["Monto"]),
-                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Cancelled,
+                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Canceled,
                             InvoiceOrigin = efectoComprobante.Equals("N") ? "Recibos de Nómina" : "Clientes",
                             InvoiceType = InvoiceType.Emited
                         };
@@ -582,7 +582,7 @@ namespace SATProcessCore.BusinessLayer.Historics
                             BillingDate = Convert.ToDateTime(drMissingReceivedUuids["FechaEmision"]),
                             CertificationDate = Convert.ToDateTime(drMissingReceivedUuids["FechaCertificacionSAT"]),
                             Total = Convert.ToDouble(drMissingReceivedUuids["Monto"]),
-                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Cancelled,
+                            InvoiceStatus = Convert.ToBoolean(intStatus) ? InvoiceStatus.InEffect : InvoiceStatus.Canceled,
                             InvoiceOrigin = "Proveedores",
                             InvoiceType = InvoiceType.Received
                         };

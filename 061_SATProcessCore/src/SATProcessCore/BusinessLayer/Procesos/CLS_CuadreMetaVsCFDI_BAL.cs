@@ -12,7 +12,8 @@ using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.DataLayer.Permissions;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.EntityObjects.SATProcess;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 
 namespace SATProcessCore.BusinessLayer.Procesos

@@ -10,7 +10,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.DataLayer.SATProcess;
 using SATProcessCore.EntityObjects.SATProcess;
 
@@ -142,7 +142,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                     tempInfo.Type = "ENTRADA";
                     // The value comes from the USUARIO environment variable, so the caller never
                     // types a user name.
-                    tempInfo.EnvironmentVariable = (int)CLS_ProgramParametersInfo.eEnvironmentVariable.USUARIO;
+                    tempInfo.EnvironmentVariable = (int)LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects.CLS_EnvironmentVariables.eVariable.Usuario;
                     tempInfo.Mandatory = true;
                     tempInfo.ProcedureId = info.Id;
 
@@ -185,8 +185,8 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                         ProgramSectionName = CLS_ButtonInfo.eSectionProgramName.CmdProcedimientos.ToString(),
                         Prompt = strPromptBoton,
                         Description = "Marca los comprobantes cancelados como vistos",
-                        ProcessType = CLS_ButtonInfo.eType.ProcDB,
-                        ConsoftOptionType = CLS_OptionTypeInfo.eConsoftElement.PROCEDIMIENTO,
+                        ProcessType = CLS_ButtonInfo.eType.StoredProcedure,
+                        MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Procedimiento,
                         UpdateAfterExecution = true,
                         Enabled = true,
                         OptionTypeId = procedure_info.Id.ToString(),
@@ -640,7 +640,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
 
                 reportInfo.Name = strName;
                 reportInfo.Description = $"Procedimiento para obtener los registros de la verificacion de cancelados";
-                reportInfo.ReportType = CLS_ReportInfo.eReportType.Personalizado;
+                reportInfo.ReportType = CLS_ReportInfo.eReportType.ReportesDeLosModulos;
                 reportInfo.SQLStatement = strQuery;
                 var lstReportQuestionInfo = new List<CLS_ReportQuestionInfo>();
 

@@ -14,7 +14,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.Common.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Common;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
@@ -23,7 +22,6 @@ using SATProcessCore.BusinessLayer.Historics;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using SATProcessCore.BusinessLayer.Permissions;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Transactions;
 using SATProcessCore.EntityObjects.Enums;
 using System.Data.SqlClient;
 using SATProcessCore.DataLayer;
@@ -33,7 +31,7 @@ using SATProcessCore.Global;
 using SATProcessCore.BusinessLayer.Configuration.Service;
 using SATProcessCore.EntityObjects.Configuration.Service;
 using SATProcessCore.EntityObjects.AutomaticDownloadParams;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.EntityObjects.Permissions;
 using Funciones = SATProcessCore.Global.Funciones;
 
@@ -124,7 +122,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 BookInfo.Description = BookName;
                 BookInfo.HeaderTableName = BookName;
                 BookInfo.DetailTableName = "SATProcessRequestDET";
-                BookInfo.Status = CLS_BookInfo.eStatus.Enabled;
+                BookInfo.Status = CLS_BookInfo.eStatus.Active;
 
                 CLS_Template BookTemplate = new CLS_Template();
                 BookTemplate.Version = TemplateVersion;
@@ -531,7 +529,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             try
             {
                 string coneccionstring = string.Empty;
-                CLS_Project_Info Projectbyid = permission.GetProjectById(projectID);
+                EntityObjects.Permissions.Project Projectbyid = permission.GetProjectById(projectID);
                 coneccionstring = Projectbyid.EbookConnectionString;
                 return SolicitudDAL.getSolicitudMultiEmpresa(anio, numbermonth, coneccionstring);
             }
@@ -624,7 +622,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
         }
         public static string getConneccion(int projectID, CLS_ProjectPermissionFactory_BAL.eSourceData sourceData)
         {
-            CLS_Project_Info Projectbyid = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance(sourceData).GetProjectById(projectID);
+            EntityObjects.Permissions.Project Projectbyid = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance(sourceData).GetProjectById(projectID);
             return Projectbyid.EbookConnectionString;
         }
         public DataTable VerificarAuditaNet(DataTable dt)
@@ -1357,7 +1355,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             try
             {
                 //Preguntar si el usuario quiere que se agrupen los rangos de fecha, por ahora se agruparan.
-                DataTable _DtRangos = LORVAVEX.EVRERA.Funciones.SplitDate(solicitudInfo.FechaInicial, solicitudInfo.FechaFinal, 2, LORVAVEX.EVRERA.Funciones.eSplitDateMode.Mode02);
+                DataTable _DtRangos = LORVAVEX.EVRERA.Funciones.SplitDate(solicitudInfo.FechaInicial, solicitudInfo.FechaFinal, 2, LORVAVEX.EVRERA.Funciones.eSplitDateMode.Auto);
 
                 CLS_SolicitudInfo SolicitudSAT = solicitudInfo.Clone() as CLS_SolicitudInfo;
                 DateTime Fecha = DateTime.Now;
@@ -1986,7 +1984,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 CLS_StartProcess_Info StartInfo = NotificationsBAL.StartProcess();
                 CLS_ResultadoProceso_Info ResultInfo = new CLS_ResultadoProceso_Info("SATPROCESS_RESOURCES_VERIFICATION");
 
-                string userLevel = solicitudSAT.InvoiceType == CLS_SolicitudSAT_Info.Tipo_Comprobante.Emitidos ? "Emitidos" : "Recibidos";
+                string userLevel = solicitudSAT.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited ? "Emitidos" : "Recibidos";
 
                 StringBuilder _Description = new StringBuilder();
                 _Description.AppendLine("La solicitud de " + solicitudSAT.TipoSolicitud + " con el ID: " + solicitudSAT.IdSolicitud + " de " + userLevel + " en [" + CompanyName + "]");

@@ -3,17 +3,13 @@ using ConnectorSATCore.EntityObjects;
 using ConnectorSATCore.EntityObjects.Enumeradores;
 using ConnectorSATCore.EntityObjects.Interfaces;
 using ConnectorSATCore.Requester;
-using LORVAVEX.MINETRA.Administracion.DesktopUI;
-using LORVAVEX.MINETRA.Core.Estuder.Data;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using SATDownloaderCore.Core.BusinessLayer;
 using SATProcessCore.BusinessLayer.Configuration.Historics;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.Divisions;
 using SATProcessCore.BusinessLayer.Historics;
-using SATProcessCore.BusinessLayer.Monitoring;
 using SATProcessCore.BusinessLayer.Permissions;
 using SATProcessCore.BusinessLayer.Service;
 using SATProcessCore.EntityObjects.Configuration;
@@ -23,13 +19,12 @@ using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
 using SATProcessCore.EntityObjects.Enums.Historics;
 using SATProcessCore.EntityObjects.Historics;
-using SATProcessCore.EntityObjects.ProcessHistory;
 using SATProcessCore.EntityObjects.SATWSProcess;
 using SATProcessCore.Global;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATProcessCore.Properties;
 using System;
 using System.Collections.Generic;
@@ -67,7 +62,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
         private readonly CLS_GeneralConfig_BAL GralConfigBAL;
 
-        private CLS_GeneralConfig_Info GralConfigInfo;
+        private SATProcessCore.EntityObjects.CLS_GeneralConfig_Info GralConfigInfo;
 
         private readonly CLS_Certificate_BAL _Certificate_BAL;
 
@@ -1152,7 +1147,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                             if (incidence.BillingDate >= solicitudInfoSAT.FechaInicial &&
                                 incidence.BillingDate <= solicitudInfoSAT.FechaFinal &&
                                 incidence.InvoiceType == solicitudInfoSAT.InvoiceType &&
-                                incidence.InvoiceStatus == InvoiceStatus.Cancelled)
+                                incidence.InvoiceStatus == InvoiceStatus.Canceled)
                             {
                                 incidence.Incorporated = true;
                                 incidence.ImportationMessage = string.Empty;
@@ -2279,7 +2274,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     message.AppendFormat("Error solicitud RFC={0}, Id={1}, Acción={2}, Error: {3}", SolicitudSat.RFCSolicitante,
                         SolicitudSat.IdSolicitud, ExecuteAction, errorMsg);
                     var BitacoraBAL = new CLS_Bitacora();
-                    BitacoraBAL.PushBitacora(gUsuario, CLS_BitacoraInfo.eType.Smart, message.ToString(), "SmartEngine");
+                    BitacoraBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Smart, message.ToString(), "SmartEngine");
                 }
             }
             catch (Exception e)

@@ -6,30 +6,21 @@ using System.Security.Cryptography.X509Certificates;
 using Ionic.Zip;                 // Paquete ZIP
 
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.Global;
 
 using SATProcessCore.EntityObjects;
 using SATProcessCore.DataLayer;
 using SATProcessCore.DataLayer.SATProcess;
 using SATProcessCore.BusinessLayer.SATWSProcess;
 using SATProcessCore.Global;
-using LORVAVEX.EVRERA.BusinessLayer.Conecction;
-using LORVAVEX.EVRERA.BusinessLayer.Exceptions;
-using SATProcessCore.Extensores;
-using LORVAVEX.EVRERA.DataLayer.Permissions;
 using System.Xml.Serialization;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using SATProcessCore.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.EVRERA.BusinessLayer.SATWSProcess;
 using SATProcessCore.BusinessLayer.Permissions;
-using SATProcessCore.Entities;
-using LORVAVEX.MINETRA.CoreFoundation.System;
 using ReaderCFDI.Loader;
 using ReaderCFDI.Import;
-using LORVAVEX.MINETRA.Safe;
 using ImportCFDI.BusinessLayer;
 using SATProcessCore.BusinessLayer.SATProcess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
@@ -198,7 +189,7 @@ namespace SATProcessCore.BusinessLayer.Service
 
                 // Single quotes are doubled so the request id can be placed inside the quoted
                 // SQL-style filter. A null IdSolicitud leaves the quotes empty.
-                var filter = $"{CLS_DescargaInfo.Propiedades.IdSolicitud}='{WSSolicitud.IdSolicitud?.Replace("'", "''")}'";
+                var filter = $"{CLS_DescargaInfo.FieldNames.IdSolicitud}='{WSSolicitud.IdSolicitud?.Replace("'", "''")}'";
                 Descargas = DescargaBAL.GetEntityObjectByFilter(filter);
                 if (Descargas != null && Descargas.Count > 0)
                 {
@@ -326,7 +317,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 SATProcessCore.BusinessLayer.SATWSProcess.CLS_Descarga_BAL DescargaBAL = new BusinessLayer.SATWSProcess.CLS_Descarga_BAL(ConnectionString);
                 List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo> Descargas = new List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo>();
 
-                var filter = $"{LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo.Propiedades.IdSolicitud}='{solicitudInfoSAT.IdSolicitud?.Replace("'", "''")}'";
+                var filter = $"{LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_DescargaInfo.FieldNames.IdSolicitud}='{solicitudInfoSAT.IdSolicitud?.Replace("'", "''")}'";
                 Descargas = DescargaBAL.GetEntityObjectByFilter(filter);
                 // A null result is treated as failure, while an empty list reaches
                 // ExecuteExtraccionAutomatica, which also returns 1004.

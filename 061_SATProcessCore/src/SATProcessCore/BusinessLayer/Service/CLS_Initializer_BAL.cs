@@ -6,7 +6,7 @@ using SATProcessCore.BusinessLayer.Configuration.Service;
 using SATProcessCore.Global;
 using SATProcessCore.Properties;
 using SATProcessCore.BusinessLayer.Permissions;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace SATProcessCore.BusinessLayer.Service
 {
@@ -140,7 +140,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 CLS_ServiceSettings.ServiceUser = userPermission.UserLogin;
                 CLS_ServiceSettings.ServiceUserPassword = userPermission.UserPassword;
                 CLS_ServiceSettings.ServiceUserInitials = userPermission.UserInitials;
-                CLS_Execute executeBAL = new CLS_Execute();
+                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute executeBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute();
                 string[] csTerminalParams = new string[]
                 {
                     userPermission.UserLogin,

@@ -6,7 +6,7 @@ using System.IO;
 using System.Xml;
 using System.Text.RegularExpressions;
 
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using ReaderCFDI.Import;
 using ReaderCFDI.Loader;
 using ImportCFDI.BusinessLayer;
@@ -18,7 +18,7 @@ using SATProcessCore.BusinessLayer.SATWSProcess;
 using SATProcessCore.DataLayer.Configuration.AutomaticDownloadParams;
 using SATProcessCore.DataLayer.Permissions;
 using SATProcessCore.EntityObjects;
-using SATProcessCore.EntityObjects.Enums.SolicitudSAT;
+using static SATProcessCore.EntityObjects.Enums.SolicitudSAT;
 using SATProcessCore.EntityObjects.Historics;
 using SATProcessCore.EntityObjects.Permissions;
 using SATProcessCore.EntityObjects.SATWSProcess;
@@ -964,7 +964,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
             metaSatControlBAL.CargarEstructuraTabla(meta);
             GetMetadata(meta, fileName);
             metaSatBAL.ImportMetadata(meta, ProjectID);
-            var tipo = invoiceType == InvoiceType.Emited ? CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitido : CLS_SolicitudUsuario_Info.Tipo_Comprobante.Recibido;
+            var tipo = invoiceType == InvoiceType.Emited ? CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos : CLS_SolicitudUsuario_Info.Tipo_Comprobante.Recibidos;
             var solicitudUsuario = new CLS_SolicitudUsuario_Info
             {
                 FechaInicial = startDate,

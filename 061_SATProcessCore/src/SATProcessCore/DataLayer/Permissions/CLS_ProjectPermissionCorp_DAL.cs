@@ -1,11 +1,7 @@
-using LORVAVEX.MINETRA.CoreFoundation.Base.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Corp.BusinessLayer;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.Interfaces;
-using LORVAVEX.EVRERA.Structures;
 using SATProcessCore.EntityObjects.Permissions;
 using System;
 using System.Data;
@@ -58,7 +54,7 @@ namespace SATProcessCore.DataLayer.Permissions
                 lock (LockObject)
                 {
                     var projectPermission = new ProjectPermission();
-                    var user = CLS_User_BAL.GetUserByInitials(userInitials) as CLS_USUARIO;
+                    var user = CLS_USUARIO.GetUsuaurioByIniciales_(userInitials);
 
                     projectPermission.UserInitials = user?.Iniciales;
                     projectPermission.UserLogin = user?.Login;
@@ -273,7 +269,7 @@ namespace SATProcessCore.DataLayer.Permissions
         {
             try
             {
-                return CLS_User_BAL.GetUserByInitials(Initials) as CLS_USUARIO;
+                return CLS_USUARIO.GetUsuaurioByIniciales_(Initials);
             }
             catch (Exception)
             {

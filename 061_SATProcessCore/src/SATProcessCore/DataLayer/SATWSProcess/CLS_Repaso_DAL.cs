@@ -104,7 +104,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
             {
                 if(RepasoInfo != null){
                     List<LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues> FieldValuesList = new List<LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues>();
-                    FieldValuesList.Add(new LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("IDINTERNO", RepasoInfo.IdInterno, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    FieldValuesList.Add(new LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("IDINTERNO", RepasoInfo.IdInterno, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     // Dates are sent as text formatted with the current culture's
                     // DateTime.ToString(). How they are read back depends on how InsertinBook
                     // parses them.
@@ -141,7 +141,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 if (RepasoInfo != null) {
                     List<LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues> FieldValuesList = 
                         new List<LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues> {
-                            new LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("IDINTERNO", RepasoInfo.IdInterno, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String),
+                            new LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("IDINTERNO", RepasoInfo.IdInterno, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING),
                             new LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FECHA", RepasoInfo.Fecha.ToString().Trim(),LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime),
                             new LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FECHAINICIAL", RepasoInfo.FechaInicial.ToString().Trim(),LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime),
                             new LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FECHAFINAL", RepasoInfo.FechaFinal.ToString(),LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime),

@@ -1,5 +1,4 @@
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ProjectFolders;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA.DataAccess;
 using SATProcessCore.EntityObjects.Enums;
@@ -11,11 +10,8 @@ using System.Linq;
 using System.Text;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ZeroSATLink;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ZeroSATLink;
-using SATProcessCore.EntityObjects.Proceso.ZeroSATLink;
 
 namespace SATProcessCore.DataLayer.SATWSProcess
 {
@@ -133,8 +129,8 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         // that test "Padre IS NULL OR Padre = ''" treat both as having no parent.
                         ImportDataList.Add(new CLS_FieldValues("Padre", SolicitudInfo.Padre == null ? null : SolicitudInfo.Padre.ToString(), ModEnums.FieldType.Txt));
                         ImportDataList.Add(new CLS_FieldValues("NivelDivision", string.Format("{0}", SolicitudInfo.NivelDivision), ModEnums.FieldType.Num));
-                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.Bit));
-                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.Bit));
+                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.bit));
+                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.bit));
 
                         // The insert result comes straight from InsertinBook. This class does not
                         // check the value or the row it refers to.
@@ -187,8 +183,8 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         ImportDataList.Add(new CLS_FieldValues("IdSolicitudUsuario", SolicitudInfo.IdSolicitudUsuario, ModEnums.FieldType.Txt));
                         ImportDataList.Add(new CLS_FieldValues("Padre", SolicitudInfo.Padre, ModEnums.FieldType.Txt));
                         ImportDataList.Add(new CLS_FieldValues("NivelDivision", string.Format("{0}", SolicitudInfo.NivelDivision), ModEnums.FieldType.Num));
-                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.Bit));
-                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.Bit));
+                        ImportDataList.Add(new CLS_FieldValues("ByWebScraping", string.Format("{0}", (SolicitudInfo.ByWebScraping ? 1 : 0)), ModEnums.FieldType.bit));
+                        ImportDataList.Add(new CLS_FieldValues("SplitByMetadata", string.Format("{0}", (SolicitudInfo.SplitByMetadata ? 1 : 0)), ModEnums.FieldType.bit));
 
                         // The update targets the row by SolicitudInfo.Id, and every listed column
                         // is overwritten with the object's current values.
@@ -693,7 +689,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 lock (LockObject) {
 
                     // Releasing a request sets its priority to 0 and then shifts every request in
-                    // Procesando or Procesando2 down by one. For example, priorities 3, 4 and 5
+                    // EsperaDescarga or EsperaRecuperacion down by one. For example, priorities 3, 4 and 5
                     // become 2, 3 and 4.
                     SqlHelper.ExecuteNonQuery(string.Empty
                         + string.Format("BEGIN TRY {0}", "\n")
@@ -701,7 +697,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         + string.Format("      UPDATE {0} SET {1}=0 WHERE NUM_DOC={2} {3}",
                         HeaderTableName, "PrioridadEnCola", Num_Doc, "\n")
                         + string.Format("      UPDATE {0} SET {1}={1}-1 WHERE {2} = {3} OR {2} = {4} {5}",
-                        HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)SolicitudSAT.Status.Procesando, (int)SolicitudSAT.Status.Procesando2, "\n")
+                        HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)SolicitudSAT.Status.EsperaDescarga, (int)SolicitudSAT.Status.EsperaRecuperacion, "\n")
                         + string.Format("  COMMIT TRANSACTION {0}", "\n")
                         + string.Format("END TRY {0}", "\n")
                         + string.Format("BEGIN CATCH {0}", "\n")
@@ -732,10 +728,10 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     string strFilterEstaus = string.Empty;
                     // Only requests already sent, received, downloaded or finished count as
                     // existing. Requests in error or waiting states do not block a new one.
-                    strFilterEstaus += string.Format(" AND ({0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Enviada);
-                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Descargado);
-                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Recibida);
-                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.DescargadoCompletado);
+                    strFilterEstaus += string.Format(" AND ({0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Terminada);
+                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Importada);
+                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Aceptada);
+                    strFilterEstaus += string.Format(" OR {0} = {1}", "EstatusAuditaNET", (int)SolicitudSAT.Status.Recuperada);
                     strFilterEstaus += string.Format(" OR {0} = {1})", "EstatusAuditaNET", (int)SolicitudSAT.Status.Finalizado);
 
                     // Empty RFCs, an empty TipoSolicitud, an empty RFCSolicitante or an empty

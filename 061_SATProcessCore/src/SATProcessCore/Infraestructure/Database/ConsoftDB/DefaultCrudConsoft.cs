@@ -1,6 +1,6 @@
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.EVRERA.DataAccess;
 using SATProcessCore.Exceptions.Errors;
 using SATProcessCore.Infraestructure.Database.ConsoftDB.Helpers;

@@ -1,4 +1,4 @@
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 
 namespace SATProcessCore.Infraestructure.Database.ConsoftDB.Interfaces
 {

@@ -1,4 +1,3 @@
-using LORVAVEX.EVRERA.DataAccess.Infrastructure;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -12,12 +11,9 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using MinetraCore.MinetraDataTools;
 using SATProcessCore;
 using SATProcessCore.BusinessLayer.SATWSProcess;
 using SATProcessCore.EntityObjects.SATWSProcess;
-using SATProcessCore.Enums;
-using static Connector.SATCore.Workers.DownloaderWorker;
 using System.IO;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BackgroundTask;
@@ -158,7 +154,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                             iSeconds = 60;
                             break;
                     }
-                    Global.Funciones.Log($"Importación de metadatos en espera {iSeconds} segundos...",$"DescargarMetadatos_{ProjectId}");
+                    SATProcessCore.Global.Funciones.Log($"Importación de metadatos en espera {iSeconds} segundos...",$"DescargarMetadatos_{ProjectId}");
                     System.Threading.Thread.Sleep(iSeconds*1000);
                 }
                 // Reached only when all thirteen waits ran out and the lock is still present.
@@ -207,7 +203,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         // import still counts as finished and the lock is released.
                         if (!string.IsNullOrEmpty(dtres.Rows[0]["ERRORMESSAGE"].ToString()))
                         {
-                            Global.Funciones.Log($"SP_BulkInsertToTables: {dtres.Rows[0]["ERRORMESSAGE"]}", $"DescargarMetadatos_{ProjectId}");
+                            SATProcessCore.Global.Funciones.Log($"SP_BulkInsertToTables: {dtres.Rows[0]["ERRORMESSAGE"]}", $"DescargarMetadatos_{ProjectId}");
                         }
                     }
                 }
@@ -230,7 +226,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 {
                     File.Delete(sLockFile);
                 }
-                Global.Funciones.Log($"ERROR: {ex.Message}",$"DescargarMetadatos_{ProjectId}");
+                SATProcessCore.Global.Funciones.Log($"ERROR: {ex.Message}",$"DescargarMetadatos_{ProjectId}");
                 // The message is logged under the project's log name before it is rethrown with a
                 // method prefix.
                 throw new Exception("ImportMetadata: " + ex.Message);
@@ -599,7 +595,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         }
         public DataTable GetCanceled(DateTime initialDate, DateTime finalDate, SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType invoice, string rfc)
         {
-            if (invoice == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Eissued)
+            if (invoice == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited)
             {
                 return MetadatosSATDAL.GetCanceledEmited(initialDate, finalDate, rfc);
             }
@@ -849,7 +845,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         }
         public List<string> GetCanceledOnDb(DateTime startDate, DateTime endDate, SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType invoiceType, string companyRfc)
         {
-            if (invoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Eissued)
+            if (invoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited)
             {
                 return MetadatosSATDAL.GetCanceledEmitedOnDb(startDate, endDate, companyRfc);
             }

@@ -4,13 +4,9 @@ using ConnectorSATCore.EntityObjects.Interfaces;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Interfaces;
-using LORVAVEX.MINETRA.CoreFoundation.Foundation.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Common;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
+using CLS_Template = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 {
@@ -38,7 +34,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 Book.Description = BookName;
                 Book.HeaderTableName = BookName;
                 Book.DetailTableName = BookName + "DET";
-                Book.Status = CLS_BookInfo.eStatus.Enabled;
+                Book.Status = CLS_BookInfo.eStatus.Active;
                 //Plantilla
                 CLS_Template Template = new CLS_Template();
                 Template.Version = TemplateVersion;

@@ -7,17 +7,11 @@ using System.Collections.Generic;
 using System.Media;
 using System.Web;
 using System.Windows.Forms;
-using DevExpress.XtraPdfViewer;
-using DevExpress.XtraRichEdit;
-using DevExpress.XtraRichEdit.Layout;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Mail;
 using SATProcessCore.BusinessLayer.SATProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATService;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
 using SATProcessCore.EntityObjects.DownloadCenter;
 using SATProcessCore.Global;
-using SATProcessCore.Security.SMRV;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
 using System.ServiceModel;
@@ -25,7 +19,6 @@ using System.ServiceModel;
 using SATProcessCore.EntityObjects.Enums;
 using Microsoft.Win32.TaskScheduler;
 using Task = System.Threading.Tasks.Task;
-using SATProcessCore.BusinessLayer.CloudMessage;
 using SATProcessCore.EntityObjects.Configuration.Historics;
 using SATProcessCore.BusinessLayer.Historics;
 using SATProcessCore.EntityObjects.Enums.Historics;
@@ -150,7 +143,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // is one reconciliation row per day in the range, no day is still missing that
                 // type with Estatus 0, and the metadata-vs-CFDI difference adds up to zero across
                 // the range.
-                if (userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.TipoComprobanteSAT.Emitido)
+                if (userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos)
                     cuadresTerminados = cuadres.Count == dias && !cuadres.Any(x => x.TipoComprobantesFaltantes == eMissingInvoiceType.Emitidos && x.Estatus == 0) && cuadres.Sum(x => x.DiferenciaEmitidasMetaVsCFDI) == 0;
                 else
                     cuadresTerminados = cuadres.Count == dias && !cuadres.Any(x => x.TipoComprobantesFaltantes == eMissingInvoiceType.Recibidos && x.Estatus == 0) && cuadres.Sum(x => x.DiferenciaRecibidasMetaVsCFDI) == 0;

@@ -2,37 +2,22 @@ using HtmlAgilityPack;
 using Ionic.Zip;
 using Microsoft.Win32.TaskScheduler;
 using ReaderCFDI;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SAT.Communication;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SAT.ComunicationServices;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.GLOBAL.MODELINTERFACES;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATDownloaderCore;
-using SATProcessCore.BusinessLayer.CFDIServices;
-using SATProcessCore.BusinessLayer.CloudAnalysis;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.MissingInvoices;
-using SATProcessCore.BusinessLayer.MonitorLogProcess;
-using SATProcessCore.BusinessLayer.PDF;
 using SATProcessCore.BusinessLayer.SATProcess;
 using SATProcessCore.BusinessLayer.Service;
 using SATProcessCore.BusinessLayer.WebScraping;
 using SATProcessCore.DataLayer;
-using SATProcessCore.EntityObjects.Attributes;
-using SATProcessCore.EntityObjects.Base;
 using SATProcessCore.EntityObjects.DownloadCenter;
 using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
-using SATProcessCore.EntityObjects.Enums.SolicitudSAT;
-using SATProcessCore.EntityObjects.CfdiStats;
-using SATProcessCore.EntityObjects.Global.Mail;
+using static SATProcessCore.EntityObjects.Enums.SolicitudSAT;
 using SATProcessCore.EntityObjects.Historics;
 using SATProcessCore.EntityObjects.MissingInvoices;
-using SATProcessCore.EntityObjects.Rules.Information;
-using SATProcessCore.EntityObjects.Rules.Rule;
-using SATProcessCore.EntityObjects.Rules.RuleContent;
-using SATProcessCore.EntityObjects.Rules.Summary;
 using SATProcessCore.EntityObjects.SATProcess;
 using System;
 using System.Collections.Concurrent;
@@ -44,10 +29,6 @@ using System.Web;
 using System.Web.Services.Protocols;
 using System.Windows.Forms;
 using System.Xml.XPath;
-using Minetra.Comparison.Serializer;
-using Minetra.CustomFilter;
-using Minetra.UpdaterComponent;
-using Flags = LORVAVEX.EVRERA.GLOBAL.Flags;
 using Task = System.Threading.Tasks.Task;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
@@ -174,7 +155,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         var bal = new SATProcessCore.BusinessLayer.WebScraping.CLS_PhpWebScraping_BAL(projectSettings.ProjectId, projectSettings.EbookConnectionString,"");
                         var missingUUIDs = new List<string>();
                         missingInvoices.ForEach(x => missingUUIDs.Add(x.UUID));
-                        var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.ISSUED : SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.RECEIVED;
+                        var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited : SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Received;
                         bal.DownloadAndImportXmlByUUIDs(missingUUIDs, userRequest.FechaInicial, userRequest.FechaFinal, invoiceType, false);
 
                         // These fields are set only after the download and import call returns. If
@@ -297,7 +278,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 // The company is matched by CompanyId equal to the project id, not by position.
                 var companyRfc = scheduledDocument.Companies.Find(x => x.CompanyId == projectSettings.ProjectId).Rfc;
-                var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.SATProcess.eInvoiceType.ISSUED : SATProcessCore.EntityObjects.SATProcess.eInvoiceType.RECEIVED;
+                var invoiceType = userRequest.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? SATProcessCore.EntityObjects.SATProcess.eInvoiceType.Emitidos : SATProcessCore.EntityObjects.SATProcess.eInvoiceType.Recibidos;
                 var squaringBal = new SATProcessCore.BusinessLayer.SATProcess.CLS_CuadresDiariosBAL(projectSettings.EbookConnectionString);
                 var invoiceDifferencesBal = new SATProcessCore.BusinessLayer.SATProcess.CLS_CFDIsFaltantesBAL(projectSettings.EbookConnectionString);
 

@@ -2,17 +2,14 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using LORVAVEX.EVRERA;
-using SATProcessCore.LogicLayer.SIN_Encriptado;
 using LORVAVEX.EVRERA.BusinessLayer;
-using SATProcessCore.DataAccessLayer.SQL;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Global;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.LogicLayer.SAT_Conection;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.LogicLayer.Service;
 using SATProcessCore.EntityObjects.Configuration.Service;
 using SATProcessCore.Global;
+using Funciones = SATProcessCore.Global.Funciones;
+using CLS_Execution_BAL = ServerZeroCore.BusinessLayer.CLS_Execution_BAL;
 using System.Threading;
 using System.ServiceProcess;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
@@ -22,17 +19,12 @@ using System.Diagnostics;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net;
 using ServerZeroCore.BusinessLayer;
 using ServerZeroCore.EntityObjects;
-using SATProcessCore.EntityObjects.Interfaces;
 using SATProcessCore.BusinessLayer.Service;
 using SATProcessCore.BusinessLayer.SATWSProcess;
 using System.Threading.Tasks;
 using Ionic.Zip;
 using SATProcessCore.BusinessLayer.SATProcess;
 using SATProcessCore.EntityObjects.Enums;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATDownloader;
-using LORVAVEX.MINETRA.CoreFoundation.Global;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Bitacora;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Bitacoras;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 {

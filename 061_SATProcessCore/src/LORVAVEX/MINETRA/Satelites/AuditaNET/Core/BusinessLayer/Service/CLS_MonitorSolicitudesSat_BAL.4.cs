@@ -1,21 +1,14 @@
 #region Librerias
 
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.DataBinding.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.Repository.Kernel;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.Repository.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.Repository.SATWSProcess.Containers;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using ServerZeroCore.BusinessLayer;
 using ServerZeroCore.EntityObjects;
 using ServerZeroCore.Global;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Service;
 using SATProcessCore.BusinessLayer.SATWSProcess;
-using SATProcessCore.DataAccessLayer;
-using SATProcessCore.DataAccessLayer.DataBinding;
-using SATProcessCore.DataAccessLayer.Repository.SATWS;
 using SATProcessCore.EntityObjects;
 using SATProcessCore.EntityObjects.Configuration;
 using SATProcessCore.Global;
@@ -27,7 +20,6 @@ using System.Threading;
 using System.Threading.Tasks;
 using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudUsuario_Info;
 using static SATProcessCore.Global.Funciones;
-using static SATProcessCore.Global.Utilidades;
 
 #endregion Librerias
 

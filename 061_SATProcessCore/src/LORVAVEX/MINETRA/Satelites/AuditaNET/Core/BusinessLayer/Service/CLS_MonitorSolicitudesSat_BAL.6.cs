@@ -8,24 +8,16 @@ using System.ServiceModel;
 using System.Threading;
 using System.Timers;
 
-using LORVAVEX.MINETRA.Satelites.SAT.Core.EntityObjects.SATWSProcess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Common.BusinessLayer;
+using CLS_Notifications_BAL = SATProcessCore.BusinessLayer.CLS_Notifications_BAL;
 using LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.Common.PresentationLayer;
-using LORVAVEX.MINETRA.CoreFoundation.DTS.Localizador;
-using LORVAVEX.MINETRA.CoreFoundation.DTS.Palomita;
-using LORVAVEX.MINETRA.Library.MinetraLogic.Seguridad;
-using LORVAVEX.MINETRA.CoreFoundation.DTS.FiscalPeriods;
 using SATProcessCore.EntityObjects;
 using SATProcessCore.EntityObjects.DownloadCenter;
-using SATProcessCore.EntityObjects.DownloadCenter.Calculations;
 using SATProcessCore.Global;
-using SATProcessCore.Cryptography;
-using LORVAVEX.MINETRA.DataAccessLayer;
-using LORVAVEX.MINETRA.DataAccessLayer.BaseClasses;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.EntityObjects.Permissions;
@@ -34,7 +26,6 @@ using SATProcessCore.DataLayer.Permissions;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Service;
-using SATProcessCore.BusinessLayer.DownloadCenter.Calculations;
 using SATProcessCore.EntityObjects.Enums;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
@@ -234,12 +225,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 // This is reached when some company still needs work. The document stays
                 // INPROGRESS while user requests exist for it, and otherwise drops back to
-                // PENDING, so a document that generated no requests can be picked up again.
+                // TOSTART, so a document that generated no requests can be picked up again.
                 if (SchedulingDocument.Status != eStatus.FINISHED)
                 {
                     CLS_SolicitudUsuario_BAL userRequestBal = new CLS_SolicitudUsuario_BAL();
                     List<CLS_SolicitudUsuario_Info> usrReqInfoList = userRequestBal.GetUserRequestsBySheduledDocument(SchedulingDocument.Id);
-                    SchedulingDocument.Status = usrReqInfoList.Any() ? eStatus.INPROGRESS : eStatus.PENDING;
+                    SchedulingDocument.Status = usrReqInfoList.Any() ? eStatus.INPROGRESS : eStatus.TOSTART;
                 }
 
                 StandardSchedulingDocumentBal.SaveSchedulingDocument(SchedulingDocument);
@@ -259,9 +250,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             CLS_Notifications_BAL notBal = null;
             CLS_StartProcess_Info start = null;
             CLS_ResultadoProceso_Info resultado = null;
-            // Notifications and the result summary exist only for PROGRAMADO runs. For other
+            // Notifications and the result summary exist only for RECURRENTE runs. For other
             // execution types, resultado stays null and every use below is guarded.
-            if (SchedulingDocument.ExecutionType == eExecutionType.PROGRAMADO)
+            if (SchedulingDocument.ExecutionType == eExecutionType.RECURRENTE)
             {
                 notBal = new CLS_Notifications_BAL();
                 start = notBal.StartProcess();
@@ -374,7 +365,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // With no failures the result is "Ok". Otherwise the text is the same count
                 // message whether or not a summary object exists.
                 SchedulingDocument.Result = nerrors > 0 ? resultado != null ? resultado.Description : $"Se encontraron {nerrors} descarga(s) fallida(s)." : "Ok";
-                SchedulingDocument.Status = nerrors > 0 ? eStatus.FINISHED_ERRORS : eStatus.FINISHED;
+                SchedulingDocument.Status = nerrors > 0 ? eStatus.DOWNLOAD_ERROR : eStatus.FINISHED;
                 StandardSchedulingDocumentBal.SchedulingDocument.UpdateStatus(SchedulingDocument.Id, SchedulingDocument.Status);
 
                 return;

@@ -1,39 +1,12 @@
-using Core.CustomExceptions;
-using CSP.Core.Exceptions.CustomExceptions;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataSource;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataSource.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataSource.SATWSProcess.BUILDER;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using SATProcessCore.EntityObjects.Enums;
-using SATProcessCore.EntityObjects.Transaction;
-using LORVAVEX.MINETRA.Satelites.COMPLEMENTO.IMPORTCFDI.BusinessLayer.Interfaces;
-using LORVAVEX.ConnectorSATCore.BusinessLayer;
-using LORVAVEX.ConnectorSATCore.BusinessLayer.WS;
-using LORVAVEX.ConnectorSATCore.EntityObjects;
-using LORVAVEX.CORE_SAT.BUSINESSLAYER;
-using LORVAVEX.CORE_SAT.EXCEPTIONS;
-using LORVAVEX.ENSATWS.BussinessLayer;
-using LORVAVEX.ENSATWS.EntityObject;
 using Newtonsoft.Json.Linq;
-using SADOS.Core.BusinessLayer.PublicMethod;
-using SATDownloaderCore.BusinessLayer.Service.Method;
-using SATDownloaderCore.ConnectorSATCore.BusinessLayer;
-using SAT_CL.Descarga_Masiva;
-using SAT_CL.Descarga_Masiva.CustomException;
-using SAT_CL.ExtraccionXML;
-using SAT_CL.Publicacion;
-using SATDownloaderCore.BusinessLayer;
-using SATWCoreProcess.BusinessLayer;
-using SATWCoreProcess.EntityObjects;
-using SATWSCoreProcess.BusinessLayer.Service.Method;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Linq;
 using SATProcessCore.BusinessLayer.Service;
 using System.Threading;
-using SAT_CL;
-using SAT_CL.CertificadoCSD;
 using Status = SATProcessCore.EntityObjects.Enums.SolicitudSAT.Status;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
@@ -42,7 +15,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
     {
         #region Miembros
         #region Metodos
-        private void VerificateUserRequestsAndSatRequestsStatus(ProjectSettings project, bool verifyComplete)
+        private void VerificateUserRequestsAndSatRequestsStatus(ProjectSettings project, bool verifyComplete = false)
         {
             /*CentralSolicitudes*/
             List<CLS_SolicitudUsuario_Info> centralUserRequest = project.CentralSolicitudUsuario_BAL.GetAllUserRequestWithoutCompleted(project.ProjectId);
@@ -76,7 +49,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     // this IdInterno.
                     bool completeUserRequest = false;
                     if (completeCentralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Detenido)
-                        || completeCentralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Enespera))
+                        || completeCentralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.EnEspera))
                     {
                         // For a check request, the completion helpers are skipped. It counts as
                         // done once no SAT requests remain for it.
@@ -210,7 +183,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 {
                     bool completeUserRequest = false;
                     if (centralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Detenido)
-                        || centralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Enespera))
+                        || centralRequest.EstatusSolicitud.Equals(CLS_SolicitudUsuario_Info.Estatus_Solicitud.EnEspera))
                     {
                         if (!centralRequest.IsACheck)
                         {

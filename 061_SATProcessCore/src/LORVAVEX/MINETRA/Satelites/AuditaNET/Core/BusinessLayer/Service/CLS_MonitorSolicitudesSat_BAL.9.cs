@@ -4,24 +4,20 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using LORVAVEX.MINETRA.CoreFoundation.Common.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Enums;
+using CLS_Notifications_BAL = SATProcessCore.BusinessLayer.CLS_Notifications_BAL;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using SATDownloaderCore;
-using SATProcessCore.BusinessLayer.CentralServices;
 using SATProcessCore.BusinessLayer.DownloadCenter;
 using SATProcessCore.BusinessLayer.Service;
-using SATProcessCore.BusinessLayer.SATScrapping;
 using SATProcessCore.BusinessLayer.SATWSProcess;
-using SATProcessCore.BusinessLayer.Sonda;
 using SATProcessCore.BusinessLayer.SystemResources;
 using SATProcessCore.BusinessLayer.WebScraping;
 using SATProcessCore.BusinessLayer.WebService;
 using SATProcessCore.EntityObjects.DownloadCenter;
 using SATProcessCore.EntityObjects.Enums;
 using SATProcessCore.EntityObjects.Enums.DownloadCenter;
-using SATProcessCore.EntityObjects.SATScrapping;
 using SATProcessCore.EntityObjects.SATWSProcess;
 using SATProcessCore.Global;
 using ESolicitudSAT = SATProcessCore.EntityObjects.Enums.SolicitudSAT;
@@ -454,7 +450,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // Reset per item so an earlier request's count never leaks into this one; the -1
                 // start value is never read after the loop.
                 missingUUIDs = 0;
-                if (item.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emitidas)
+                if (item.InvoiceType == SATProcessCore.EntityObjects.Enums.SolicitudSAT.InvoiceType.Emited)
                 {
                     missingUUIDs = metadatosBAL.GetMissingEmitedUUIDs(item.FechaInicial, item.FechaFinal, item.RFCSolicitante).Rows.Count;
                 }

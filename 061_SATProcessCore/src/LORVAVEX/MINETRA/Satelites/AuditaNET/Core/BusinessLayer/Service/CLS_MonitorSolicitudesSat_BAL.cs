@@ -4,15 +4,10 @@ using System.Data.SqlClient;
 using System.Threading;
 using System.Threading.Tasks;
 using LORVAVEX.EVRERA;
-using LORVAVEX.Entities;
-using LORVAVEX.MINETRA.Satelites.SAT.Descargacfdi.Logica;
-using LORVAVEX.CFDI.SAT.Contable;
 using System.Diagnostics;
-using Minetra.InterConexionSAT.Core;
-using Procesos.BusinessLayer;
 using System.Xml.Serialization;
-using LORVAVEX.MINETRA.Satelites.SAT.Descargacfdi.Datos.DS_ConsultaGlobalTableAdapters;
 using SATProcessCore.Global;
+using Funciones = SATProcessCore.Global.Funciones;
 using SATProcessCore.BusinessLayer.Configuration.Historics;
 using SATProcessCore.EntityObjects.Configuration.Historics;
 using SATProcessCore.BusinessLayer.SystemResources;
@@ -115,8 +110,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         bool EverythingIsOK;
 
         public string pathinstaltionService { get; set; }
-
-        CLS_CustomVerifyResources Verify;
 
         public CLS_Initializer_BAL Initializer { get; set; }
 

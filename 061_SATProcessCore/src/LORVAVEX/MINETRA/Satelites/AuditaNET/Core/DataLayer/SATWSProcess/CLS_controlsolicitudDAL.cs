@@ -300,17 +300,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess {
                 lock (LockObject) {
                     if ((controlsolicitud != null)) {
                         List<CLS_FieldValues> ListFV = new List<CLS_FieldValues>();
-                        ListFV.Add(new CLS_FieldValues("idsolicitud", controlsolicitud.Idsolicitud, ModEnums.FieldType.String));
-                        ListFV.Add(new CLS_FieldValues("idSolicitudUsuario", controlsolicitud.IdSolicitudUsuario, ModEnums.FieldType.String));
+                        ListFV.Add(new CLS_FieldValues("idsolicitud", controlsolicitud.Idsolicitud, ModEnums.FieldType.STRING));
+                        ListFV.Add(new CLS_FieldValues("idSolicitudUsuario", controlsolicitud.IdSolicitudUsuario, ModEnums.FieldType.STRING));
                         ListFV.Add(new CLS_FieldValues("accion", ((int)controlsolicitud.Accion).ToString(), ModEnums.FieldType.Integer));
                         ListFV.Add(new CLS_FieldValues("estatusA", ((int)controlsolicitud.EstatusA).ToString(), ModEnums.FieldType.Integer));
                         ListFV.Add(new CLS_FieldValues("estatusN", ((int)controlsolicitud.EstatusN).ToString(), ModEnums.FieldType.Integer));
                         ListFV.Add(new CLS_FieldValues("Fecha", controlsolicitud.Fecha.ToString().Trim(), ModEnums.FieldType.Date));
-                        ListFV.Add(new CLS_FieldValues("resultado", controlsolicitud.Resultado, ModEnums.FieldType.String));
+                        ListFV.Add(new CLS_FieldValues("resultado", controlsolicitud.Resultado, ModEnums.FieldType.STRING));
                         ListFV.Add(new CLS_FieldValues("intentos", controlsolicitud.Intentos.ToString().Trim(), ModEnums.FieldType.Integer));
                         ListFV.Add(new CLS_FieldValues("encola", controlsolicitud.EnCola.ToString().Trim(), ModEnums.FieldType.Integer));
-                        ListFV.Add(new CLS_FieldValues("codigo", controlsolicitud.Codigo, ModEnums.FieldType.String));
-                        ListFV.Add(new CLS_FieldValues("mensaje", controlsolicitud.Mensaje, ModEnums.FieldType.String));
+                        ListFV.Add(new CLS_FieldValues("codigo", controlsolicitud.Codigo, ModEnums.FieldType.STRING));
+                        ListFV.Add(new CLS_FieldValues("mensaje", controlsolicitud.Mensaje, ModEnums.FieldType.STRING));
                         if (!string.IsNullOrEmpty(this.HeaderTableName)) {
                             return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, ListFV, null, this.ConnectionString);
                         }
@@ -328,17 +328,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess {
                 lock (LockObject) {
                     if ((controlsolicitud != null)) {
                         List<CLS_FieldValues> ListFV = new List<CLS_FieldValues>();
-                        ListFV.Add(new CLS_FieldValues("idsolicitud", controlsolicitud.Idsolicitud, ModEnums.FieldType.String));
-                        ListFV.Add(new CLS_FieldValues("idSolicitudUsuario", controlsolicitud.IdSolicitudUsuario, ModEnums.FieldType.String));
-                        ListFV.Add(new CLS_FieldValues("accion", ((int)controlsolicitud.Accion).ToString(), ModEnums.FieldType.String));
-                        ListFV.Add(new CLS_FieldValues("estatusA", ((int)controlsolicitud.EstatusA).ToString(), ModEnums.FieldType.String));
-                        ListFV.Add(new CLS_FieldValues("estatusN", ((int)controlsolicitud.EstatusN).ToString(), ModEnums.FieldType.String));
+                        ListFV.Add(new CLS_FieldValues("idsolicitud", controlsolicitud.Idsolicitud, ModEnums.FieldType.STRING));
+                        ListFV.Add(new CLS_FieldValues("idSolicitudUsuario", controlsolicitud.IdSolicitudUsuario, ModEnums.FieldType.STRING));
+                        ListFV.Add(new CLS_FieldValues("accion", ((int)controlsolicitud.Accion).ToString(), ModEnums.FieldType.STRING));
+                        ListFV.Add(new CLS_FieldValues("estatusA", ((int)controlsolicitud.EstatusA).ToString(), ModEnums.FieldType.STRING));
+                        ListFV.Add(new CLS_FieldValues("estatusN", ((int)controlsolicitud.EstatusN).ToString(), ModEnums.FieldType.STRING));
                         ListFV.Add(new CLS_FieldValues("Fecha", controlsolicitud.Fecha.ToString().Trim(), ModEnums.FieldType.Date));
-                        ListFV.Add(new CLS_FieldValues("resultado", controlsolicitud.Resultado, ModEnums.FieldType.String));
+                        ListFV.Add(new CLS_FieldValues("resultado", controlsolicitud.Resultado, ModEnums.FieldType.STRING));
                         ListFV.Add(new CLS_FieldValues("intentos", controlsolicitud.Intentos.ToString().Trim(), ModEnums.FieldType.Integer));
                         ListFV.Add(new CLS_FieldValues("encola", controlsolicitud.EnCola.ToString().Trim(), ModEnums.FieldType.Integer));
-                        ListFV.Add(new CLS_FieldValues("codigo", controlsolicitud.Codigo, ModEnums.FieldType.String));
-                        ListFV.Add(new CLS_FieldValues("mensaje", controlsolicitud.Mensaje, ModEnums.FieldType.String));
+                        ListFV.Add(new CLS_FieldValues("codigo", controlsolicitud.Codigo, ModEnums.FieldType.STRING));
+                        ListFV.Add(new CLS_FieldValues("mensaje", controlsolicitud.Mensaje, ModEnums.FieldType.STRING));
                         if (!string.IsNullOrEmpty(this.HeaderTableName)) {
                             return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, ListFV, null, controlsolicitud.Id, this.ConnectionString);
                         }
