@@ -322,7 +322,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Funciones
                 // looked-up id is returned.
                 if (bookName != null && helpInfo != null)
                 {
-                    var book = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBook(bookName);
+                    var book = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook(bookName);
                     if (book != null && book.Id > 0)
                     {
                         // The looked-up id is passed in, so an existing help with this key is

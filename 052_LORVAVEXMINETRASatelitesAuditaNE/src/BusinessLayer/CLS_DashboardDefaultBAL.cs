@@ -16,7 +16,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer;
     using LORVAVEX.EVRERA;
     using LORVAVEX.EVRERA.BusinessLayer;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using System;
     using System.Collections.Generic;
     using System.IO;

@@ -1,7 +1,7 @@
 using MinetraCore.Classes;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -234,11 +234,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     // GetEntityObject reads an empty LASTDATE back. Non-empty dates use the
                     // current culture's ToString format.
                     flds.Add(new CLS_FieldValues("LASTDATE", 
-                        (info.FechaUltimoComprobante > DateTime.MinValue) ? info.FechaUltimoComprobante.ToString() : "", ModEnums.FieldType.DATE));
+                        (info.FechaUltimoComprobante > DateTime.MinValue) ? info.FechaUltimoComprobante.ToString() : "", ModEnums.FieldType.Date));
                     flds.Add(new CLS_FieldValues("MES", info.Mes.ToString(), ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("SERIEFOLIO", info.SerieFolio, ModEnums.FieldType.TEXT));
+                    flds.Add(new CLS_FieldValues("SERIEFOLIO", info.SerieFolio, ModEnums.FieldType.Text));
                     flds.Add(new CLS_FieldValues("TOTAL", info.TotalComprobantes.ToString(), ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("TipoComprobante", info.TipoComprobante, ModEnums.FieldType.TEXT));
+                    flds.Add(new CLS_FieldValues("TipoComprobante", info.TipoComprobante, ModEnums.FieldType.Text));
 
                     CLS_MAESTRA dbMaestra = new CLS_MAESTRA{ ConnectionString = this.ConnectionString };
                     string formName = dbMaestra.GetHeaderTableName(BookName);
@@ -268,11 +268,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     flds.Add(new CLS_FieldValues("DOWNLOADED", info.Descargado ? "1" : "0", ModEnums.FieldType.NUMBER));
                     flds.Add(new CLS_FieldValues("DIA", info.Dia.ToString(), ModEnums.FieldType.NUMBER));
                     flds.Add(new CLS_FieldValues("LASTDATE", 
-                        (info.FechaUltimoComprobante > DateTime.MinValue) ? info.FechaUltimoComprobante.ToString() : "", ModEnums.FieldType.DATE));
+                        (info.FechaUltimoComprobante > DateTime.MinValue) ? info.FechaUltimoComprobante.ToString() : "", ModEnums.FieldType.Date));
                     flds.Add(new CLS_FieldValues("MES", info.Mes.ToString(), ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("SERIEFOLIO", info.SerieFolio, ModEnums.FieldType.TEXT));
+                    flds.Add(new CLS_FieldValues("SERIEFOLIO", info.SerieFolio, ModEnums.FieldType.Text));
                     flds.Add(new CLS_FieldValues("TOTAL", info.TotalComprobantes.ToString(), ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("TipoComprobante", info.TipoComprobante, ModEnums.FieldType.TEXT));
+                    flds.Add(new CLS_FieldValues("TipoComprobante", info.TipoComprobante, ModEnums.FieldType.Text));
 
                     CLS_MAESTRA dbMaestra = new CLS_MAESTRA { ConnectionString = this.ConnectionString };
                     string formName = dbMaestra.GetHeaderTableName(BookName);

@@ -2,7 +2,7 @@ using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -127,11 +127,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     // Numbers and dates are sent as text from ToString, which follows the current
                     // culture, e.g. 12.5 becomes "12,5" under a comma-decimal culture.
                     Fields.Add(new CLS_FieldValues("versionSAT", ValesDeDespensa.version.ToString().Trim(), ModEnums.FieldType.DOUBLE));
-                    Fields.Add(new CLS_FieldValues("tipoOperacionSAT", ValesDeDespensa.tipoOperacion, ModEnums.FieldType.TEXT));
-                    Fields.Add(new CLS_FieldValues("registroPatronalSAT", ValesDeDespensa.registroPatronal, ModEnums.FieldType.TEXT));
-                    Fields.Add(new CLS_FieldValues("numeroDeCuentaSAT", ValesDeDespensa.numeroDeCuenta, ModEnums.FieldType.TEXT));
+                    Fields.Add(new CLS_FieldValues("tipoOperacionSAT", ValesDeDespensa.tipoOperacion, ModEnums.FieldType.Text));
+                    Fields.Add(new CLS_FieldValues("registroPatronalSAT", ValesDeDespensa.registroPatronal, ModEnums.FieldType.Text));
+                    Fields.Add(new CLS_FieldValues("numeroDeCuentaSAT", ValesDeDespensa.numeroDeCuenta, ModEnums.FieldType.Text));
                     Fields.Add(new CLS_FieldValues("totalSAT", ValesDeDespensa.total.ToString().Trim(), ModEnums.FieldType.DOUBLE));
-                    Fields.Add(new CLS_FieldValues("UUIDSAT", ValesDeDespensa.UUID, ModEnums.FieldType.TEXT));
+                    Fields.Add(new CLS_FieldValues("UUIDSAT", ValesDeDespensa.UUID, ModEnums.FieldType.Text));
 
                     List<List<CLS_FieldValues>> _child = new List<List<CLS_FieldValues>>();
                     // Detalles must not be null, or the loop throws and the error is rethrown with
@@ -139,12 +139,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     foreach (CLS_ValesDeDespensaDET_Info item in ValesDeDespensa.Detalles)
                     {
                         List<CLS_FieldValues> Child_Fields = new List<CLS_FieldValues>();
-                        Child_Fields.Add(new CLS_FieldValues("identificadorSAT", item.identificador, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("fechaSAT", item.fecha.ToString().Trim(), ModEnums.FieldType.DATE));
-                        Child_Fields.Add(new CLS_FieldValues("rfcSAT", item.rfc, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("curpSAT", item.curp, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("nombreSAT", item.nombre, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("numSeguridadSocialSAT", item.numSeguridadSocial, ModEnums.FieldType.TEXT));
+                        Child_Fields.Add(new CLS_FieldValues("identificadorSAT", item.identificador, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("fechaSAT", item.fecha.ToString().Trim(), ModEnums.FieldType.Date));
+                        Child_Fields.Add(new CLS_FieldValues("rfcSAT", item.rfc, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("curpSAT", item.curp, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("nombreSAT", item.nombre, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("numSeguridadSocialSAT", item.numSeguridadSocial, ModEnums.FieldType.Text));
                         Child_Fields.Add(new CLS_FieldValues("importeSAT", item.importe.ToString().Trim(), ModEnums.FieldType.DOUBLE));
 
                         _child.Add(Child_Fields);
@@ -177,22 +177,22 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 {
                     List<CLS_FieldValues> Fields = new List<CLS_FieldValues>();
                     Fields.Add(new CLS_FieldValues("versionSAT", ValesDeDespensa.version.ToString().Trim(), ModEnums.FieldType.DOUBLE));
-                    Fields.Add(new CLS_FieldValues("tipoOperacionSAT", ValesDeDespensa.tipoOperacion, ModEnums.FieldType.TEXT));
-                    Fields.Add(new CLS_FieldValues("registroPatronalSAT", ValesDeDespensa.registroPatronal, ModEnums.FieldType.TEXT));
-                    Fields.Add(new CLS_FieldValues("numeroDeCuentaSAT", ValesDeDespensa.numeroDeCuenta, ModEnums.FieldType.TEXT));
+                    Fields.Add(new CLS_FieldValues("tipoOperacionSAT", ValesDeDespensa.tipoOperacion, ModEnums.FieldType.Text));
+                    Fields.Add(new CLS_FieldValues("registroPatronalSAT", ValesDeDespensa.registroPatronal, ModEnums.FieldType.Text));
+                    Fields.Add(new CLS_FieldValues("numeroDeCuentaSAT", ValesDeDespensa.numeroDeCuenta, ModEnums.FieldType.Text));
                     Fields.Add(new CLS_FieldValues("totalSAT", ValesDeDespensa.total.ToString().Trim(), ModEnums.FieldType.DOUBLE));
-                    Fields.Add(new CLS_FieldValues("UUIDSAT", ValesDeDespensa.UUID, ModEnums.FieldType.TEXT));
+                    Fields.Add(new CLS_FieldValues("UUIDSAT", ValesDeDespensa.UUID, ModEnums.FieldType.Text));
 
                     List<List<CLS_FieldValues>> _child = new List<List<CLS_FieldValues>>();
                     foreach (CLS_ValesDeDespensaDET_Info item in ValesDeDespensa.Detalles)
                     {
                         List<CLS_FieldValues> Child_Fields = new List<CLS_FieldValues>();
-                        Child_Fields.Add(new CLS_FieldValues("identificadorSAT", item.identificador, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("fechaSAT", item.fecha.ToString().Trim(), ModEnums.FieldType.DATE));
-                        Child_Fields.Add(new CLS_FieldValues("rfcSAT", item.rfc, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("curpSAT", item.curp, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("nombreSAT", item.nombre, ModEnums.FieldType.TEXT));
-                        Child_Fields.Add(new CLS_FieldValues("numSeguridadSocialSAT", item.numSeguridadSocial, ModEnums.FieldType.TEXT));
+                        Child_Fields.Add(new CLS_FieldValues("identificadorSAT", item.identificador, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("fechaSAT", item.fecha.ToString().Trim(), ModEnums.FieldType.Date));
+                        Child_Fields.Add(new CLS_FieldValues("rfcSAT", item.rfc, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("curpSAT", item.curp, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("nombreSAT", item.nombre, ModEnums.FieldType.Text));
+                        Child_Fields.Add(new CLS_FieldValues("numSeguridadSocialSAT", item.numSeguridadSocial, ModEnums.FieldType.Text));
                         Child_Fields.Add(new CLS_FieldValues("importeSAT", item.importe.ToString().Trim(), ModEnums.FieldType.DOUBLE));
 
                         _child.Add(Child_Fields);

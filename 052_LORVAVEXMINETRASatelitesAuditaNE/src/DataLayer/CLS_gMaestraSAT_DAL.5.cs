@@ -1,7 +1,7 @@
 using System;
 
 using LORVAVEX.EVRERA.MensajeSistema;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 using LORVAVEX.MINETRA.Framework.Library;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;

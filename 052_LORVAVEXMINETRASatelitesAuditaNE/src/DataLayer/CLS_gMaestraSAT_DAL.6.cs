@@ -4,7 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.ServiceModel;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA;
 using LORVAVEX.MINETRA.WCF;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;

@@ -30,5 +30,12 @@ namespace Microsoft.Office.Interop.Excel
             get => values.TryGetValue((row, column), out var value) ? value : null;
             set => values[(row, column)] = value;
         }
+
+        /// <summary>The cell's value as stored, without Excel's currency and date conversion.</summary>
+        public object Value2
+        {
+            get => Value;
+            set => Value = value;
+        }
     }
 }

@@ -45,6 +45,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ERP
         public string TxtPath { get; set; }
         public string ErroresPath { get; set; }
         public string ExitososPath { get; set; }
+        public decimal DiferenciaCantidades { get; set; }
+        public DateTime FechaEntradaVigor { get; set; }
+        public decimal ToleranciaEntregaPendiente { get; set; }
+        public DateTime FechaInicioValidacion { get; set; }
 
         public List<CLS_ConfigPlantillaInfo> Plantillas { get; set; }
     }

@@ -12,6 +12,7 @@ using System.Data;
 using System.IO;
 using System.Net;
 using System.Text.RegularExpressions;
+using CLS_Book = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
 {

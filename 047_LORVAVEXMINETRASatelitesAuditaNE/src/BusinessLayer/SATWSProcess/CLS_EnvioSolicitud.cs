@@ -183,7 +183,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 						RFCEmisor = this.RFCEmisor,
 						RFCReceptor = this.RFCReceptor,
 						TipoSolicitud = "CFDI",
-						EstatusAuditaNET = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.Nueva,
+						EstatusAuditaNET = SolicitudSAT.Status.Nueva,
 						ImportClients = this.GeneralConfigInfo.AutoImmportClient,
 						ImportEmployes = this.GeneralConfigInfo.AutoImmportTrabajador,
 						ImportProducts = this.GeneralConfigInfo.AutoImmportProduct,
@@ -272,7 +272,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 						// process and nothing is saved locally or centrally.
 						if (SATWSSolicitudInfo.CodEstatus == "5000")
 						{
-							SATWSSolicitudInfo.EstatusAuditaNET = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.Aceptada;
+							SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
 							this.controlsolicitudesInfo.idsolicitud = SATWSSolicitudInfo.IdSolicitud;
 							this.Log("Guardando solicitud localmente...");
 							// Local save, control record and daily-summary update happen before
@@ -393,7 +393,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         RFCEmisor = SATWSSolicitudInfo.RFCEmisor,
                         RFCReceptor = SATWSSolicitudInfo.RFCReceptor,
                         TipoSolicitud = "CFDI",
-                        EstatusAuditaNET = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.Nueva,
+                        EstatusAuditaNET = SolicitudSAT.Status.Nueva,
                         ImportClients = SATWSSolicitudInfo.ImportClients,
                         ImportEmployes = SATWSSolicitudInfo.ImportEmployes,
                         ImportProducts = SATWSSolicitudInfo.ImportProducts,
@@ -470,7 +470,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         this.Log(string.Format("Respuesta: {{Id: {0}, CodEstatus: {1}, Mensaje: {2}}}", SATWSSolicitudInfodivida.IdSolicitud, SATWSSolicitudInfodivida.CodEstatus, SATWSSolicitudInfodivida.Mensaje));
                         if (SATWSSolicitudInfodivida.CodEstatus == "5000")
                         {
-                            SATWSSolicitudInfodivida.EstatusAuditaNET = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.Aceptada;
+                            SATWSSolicitudInfodivida.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                             this.controlsolicitudesInfo.idsolicitud = SATWSSolicitudInfodivida.IdSolicitud;
                             this.Log("Guardando solicitud localmente...");
                             SATWSSolicitudInfodivida.Id = SolicitudBAL.Save(SATWSSolicitudInfodivida);

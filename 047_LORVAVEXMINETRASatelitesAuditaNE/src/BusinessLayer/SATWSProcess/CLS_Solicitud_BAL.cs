@@ -17,7 +17,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Views;
 using LORVAVEX.MINETRA.CoreFoundation.Logic.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ZALREVIK_AND_OTHERS;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using ProjectInfo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ProjectInfo;
 using SystemData = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SystemData;
 
@@ -747,25 +747,25 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
         /// progress or failed reports as "Descargada". Only the finished states report as
         /// "Importada". Any other value returns an empty string.
         /// </summary>
-        public static string GetEstatusEquivalent(CLS_SolicitudInfo.Estatus _Status){
+        public static string GetEstatusEquivalent(SolicitudSAT.Status _Status){
             switch (_Status){
-                    case CLS_SolicitudInfo.Estatus.Aceptada:
-                    case CLS_SolicitudInfo.Estatus.Extrayendo:
-                    case CLS_SolicitudInfo.Estatus.Descargando:
-                    case CLS_SolicitudInfo.Estatus.EsperaDescarga:
-                    case CLS_SolicitudInfo.Estatus.DescargaFallida:
-                    case CLS_SolicitudInfo.Estatus.ExtraccionFallida:
-                    case CLS_SolicitudInfo.Estatus.Recuperacion:
-                    case CLS_SolicitudInfo.Estatus.EsperaRecuperacion:
-                    case CLS_SolicitudInfo.Estatus.RecuperacionFallida:
+                    case SolicitudSAT.Status.Aceptada:
+                    case SolicitudSAT.Status.Extrayendo:
+                    case SolicitudSAT.Status.Descargando:
+                    case SolicitudSAT.Status.EsperaDescarga:
+                    case SolicitudSAT.Status.DescargaFallida:
+                    case SolicitudSAT.Status.ExtraccionFallida:
+                    case SolicitudSAT.Status.Recuperacion:
+                    case SolicitudSAT.Status.EsperaRecuperacion:
+                    case SolicitudSAT.Status.RecuperacionFallida:
                         return "Aceptada";
 
-                    case CLS_SolicitudInfo.Estatus.Importando:
-                    case CLS_SolicitudInfo.Estatus.ImportacionFallida:
+                    case SolicitudSAT.Status.Importando:
+                    case SolicitudSAT.Status.ImportacionFallida:
                         return "Descargada";
 
-                    case CLS_SolicitudInfo.Estatus.Importada:
-                    case CLS_SolicitudInfo.Estatus.Recuperada:
+                    case SolicitudSAT.Status.Importada:
+                    case SolicitudSAT.Status.Recuperada:
                         return "Importada";
 
                     default:

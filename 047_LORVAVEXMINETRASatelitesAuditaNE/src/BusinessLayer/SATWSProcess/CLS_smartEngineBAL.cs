@@ -7,7 +7,7 @@ using AuditaNET.Requester;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;

@@ -15,7 +15,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info;
 using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo;
 
@@ -215,20 +215,20 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 //Se le asigna ya establece el status de error hasta la base de datos
                 switch (SInfo.EstatusAuditaNET)
                 {
-                    case CLS_SolicitudInfo.Estatus.Descargando:
-                        SInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.DescargaFallida;
+                    case SolicitudSAT.Status.Descargando:
+                        SInfo.EstatusAuditaNET = SolicitudSAT.Status.DescargaFallida;
                         // Only a failed download marks the first progress entry. The other
                         // failures keep their progress as it was.
                         ChangeStatusProgress(0, 0, "Error", ex.Message);
                         break;
-                    case CLS_SolicitudInfo.Estatus.Extrayendo:
-                        SInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ExtraccionFallida;
+                    case SolicitudSAT.Status.Extrayendo:
+                        SInfo.EstatusAuditaNET = SolicitudSAT.Status.ExtraccionFallida;
                         break;
-                    case CLS_SolicitudInfo.Estatus.Importando:
-                        SInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ImportacionFallida;
+                    case SolicitudSAT.Status.Importando:
+                        SInfo.EstatusAuditaNET = SolicitudSAT.Status.ImportacionFallida;
                         break;
-                    case CLS_SolicitudInfo.Estatus.Recuperando:
-                        SInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.RecuperacionFallida;
+                    case SolicitudSAT.Status.Recuperando:
+                        SInfo.EstatusAuditaNET = SolicitudSAT.Status.RecuperacionFallida;
                         break;
                 }
                 ChangeEstatus(ref SInfo, SInfo.EstatusAuditaNET);
@@ -267,7 +267,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 CLS_RequestService SATWSSBAL = new CLS_RequestService();
                 SATWSSBAL.UpdateStatusRequestOnServer(SInfo, "Importada");
                 //Actualizar el estatus de al solicitud
-                ChangeEstatus(ref SInfo, isRecovering ? CLS_SolicitudInfo.Estatus.Recuperada : CLS_SolicitudInfo.Estatus.Importada);
+                ChangeEstatus(ref SInfo, isRecovering ? SolicitudSAT.Status.Recuperada : SolicitudSAT.Status.Importada);
                 //
                 LoadData();
                 //Envía la información al correo únicamente de las solicitudes estáticas no de las dinámicas
@@ -491,9 +491,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             NumeroPaquetes = FileNameZip.Count;
             Log("Extrayendo archivo .zip...");
             //Realiza la extracción
-            if (CanExecuteStep(_WSSolicitud.EstatusAuditaNET, CLS_SolicitudInfo.Estatus.Extrayendo))
+            if (CanExecuteStep(_WSSolicitud.EstatusAuditaNET, SolicitudSAT.Status.Extrayendo))
             {
-                ChangeEstatus(ref _WSSolicitud, CLS_SolicitudInfo.Estatus.Extrayendo);
+                ChangeEstatus(ref _WSSolicitud, SolicitudSAT.Status.Extrayendo);
                 ProcesoExtraccion = 0;
                 //Valida todos los archivos
                 foreach (string ArchivoZip in FileNameZip)
@@ -524,7 +524,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         private void Execute_Importacion(ref CLS_SolicitudInfo _WSSolicitud, String FinalPathZip)
         {
             Log("Importando...");
-            ChangeEstatus(ref _WSSolicitud, CLS_SolicitudInfo.Estatus.Importando);
+            ChangeEstatus(ref _WSSolicitud, SolicitudSAT.Status.Importando);
             int StepI = 3;
             if (!RLocal) StepI--;
             if (!RCentral) StepI--;
@@ -546,24 +546,24 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         }
 
         //Utilierías
-        private bool CanExecuteStep(CLS_SolicitudInfo.Estatus Current, CLS_SolicitudInfo.Estatus Next)
+        private bool CanExecuteStep(SolicitudSAT.Status Current, SolicitudSAT.Status Next)
         {
             // A failed status only allows a retry of the same step. Any other status allows every
             // step.
             switch (Current)
             {
-                case CLS_SolicitudInfo.Estatus.DescargaFallida: return Next == CLS_SolicitudInfo.Estatus.Descargando;
-                case CLS_SolicitudInfo.Estatus.ExtraccionFallida: return Next == CLS_SolicitudInfo.Estatus.Extrayendo;
-                case CLS_SolicitudInfo.Estatus.ImportacionFallida: return Next == CLS_SolicitudInfo.Estatus.Importando;
-                case CLS_SolicitudInfo.Estatus.RecuperacionFallida: return Next == CLS_SolicitudInfo.Estatus.Recuperando;
+                case SolicitudSAT.Status.DescargaFallida: return Next == SolicitudSAT.Status.Descargando;
+                case SolicitudSAT.Status.ExtraccionFallida: return Next == SolicitudSAT.Status.Extrayendo;
+                case SolicitudSAT.Status.ImportacionFallida: return Next == SolicitudSAT.Status.Importando;
+                case SolicitudSAT.Status.RecuperacionFallida: return Next == SolicitudSAT.Status.Recuperando;
                 default: return true;
             }
         }
-        private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, CLS_SolicitudInfo.Estatus WsEstatus)
+        private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, SolicitudSAT.Status WsEstatus)
         {
             // The old status must be read before it is overwritten. The priority entry is only
             // removed when the request leaves a waiting state.
-            bool WasWaiting = _WSSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EsperaDescarga || _WSSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EsperaRecuperacion;
+            bool WasWaiting = _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion;
             _WSSolicitud.EstatusAuditaNET = WsEstatus;
             SATSolicitudBAL.Save(_WSSolicitud);
             if (WasWaiting) SATSolicitudBAL.RemovePriority(_WSSolicitud.Id);

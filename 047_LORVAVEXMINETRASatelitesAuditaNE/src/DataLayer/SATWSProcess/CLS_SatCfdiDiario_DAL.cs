@@ -12,7 +12,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
@@ -1378,9 +1378,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                             if (Convert.ToInt32(dtPresentacion.Rows[k]["Status"]) != 1)
                             {
                                 // The status number is turned into the member name of
-                                // CLS_SolicitudInfo.Estatus. A value with no matching member
+                                // SolicitudSAT.Status. A value with no matching member
                                 // yields null.
-                                dtPresentacion.Rows[k]["Accion"] = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), Convert.ToInt32(dtsolicitudinfoestatus.Rows[i]["EstatusAuditanet"]));
+                                dtPresentacion.Rows[k]["Accion"] = Enum.GetName(typeof(SolicitudSAT.Status), Convert.ToInt32(dtsolicitudinfoestatus.Rows[i]["EstatusAuditanet"]));
                             }
                             dtPresentacion.Rows[k]["idsolicitud"] = dtsolicitudinfoestatus.Rows[i]["idsolicitud"];
 

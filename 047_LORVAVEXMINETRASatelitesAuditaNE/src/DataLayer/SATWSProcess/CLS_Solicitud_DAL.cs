@@ -268,12 +268,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         // Enum.Parse accepts the stored number as text. A number with no matching
                         // member still parses, and in that case Enum.GetName on the next line
                         // returns null.
-                        SolicitudInfo.EstatusAuditaNET = (CLS_SolicitudInfo.Estatus)Enum.Parse(typeof(CLS_SolicitudInfo.Estatus), Row["EstatusAuditaNET"].ToString());
-                        SolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), SolicitudInfo.EstatusAuditaNET);
+                        SolicitudInfo.EstatusAuditaNET = (SolicitudSAT.Status)Enum.Parse(typeof(SolicitudSAT.Status), Row["EstatusAuditaNET"].ToString());
+                        SolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), SolicitudInfo.EstatusAuditaNET);
                         // Requests waiting for download show their queue position in the
                         // description. Example: priority 4 turns the text into the status name
                         // followed by "[4]".
-                        if (SolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EsperaDescarga)
+                        if (SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga)
                             if (Row["PrioridadEnCola"] != DBNull.Value)
                                 SolicitudInfo.DescEstatusAuditaNET += String.Format("[{0}]", Row["PrioridadEnCola"].ToString());
                     }

@@ -3,7 +3,7 @@ using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -208,10 +208,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
 
                     List<CLS_FieldValues> Lst = new List<CLS_FieldValues>();
                     Lst.Add(new CLS_FieldValues("estatus", ((int)rutasolicitudes.estatus).ToString(), ModEnums.FieldType.NUMERIC));
-                    Lst.Add(new CLS_FieldValues("estatusN", ((int)rutasolicitudes.estatusN).ToString(), ModEnums.FieldType.TEXT));
-                    Lst.Add(new CLS_FieldValues("accion", ((int)rutasolicitudes.accion).ToString(), ModEnums.FieldType.TEXT));
+                    Lst.Add(new CLS_FieldValues("estatusN", ((int)rutasolicitudes.estatusN).ToString(), ModEnums.FieldType.Text));
+                    Lst.Add(new CLS_FieldValues("accion", ((int)rutasolicitudes.accion).ToString(), ModEnums.FieldType.Text));
                     Lst.Add(new CLS_FieldValues("prioridad", rutasolicitudes.prioridad.ToString().Trim(), ModEnums.FieldType.NUMERIC));
-                    Lst.Add(new CLS_FieldValues("resultado", rutasolicitudes.resultado, ModEnums.FieldType.TEXT));
+                    Lst.Add(new CLS_FieldValues("resultado", rutasolicitudes.resultado, ModEnums.FieldType.Text));
                     Lst.Add(new CLS_FieldValues("intentos", rutasolicitudes.intentos.ToString().Trim(), ModEnums.FieldType.NUMERIC));
                    
                     // Nothing is written while the book's table name is unresolved. In that case
@@ -241,7 +241,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     Lst.Add(new CLS_FieldValues("estatusN", ((int)rutasolicitudes.estatusN).ToString(), ModEnums.FieldType.NUMERIC));
                     Lst.Add(new CLS_FieldValues("accion", ((int)rutasolicitudes.accion).ToString(), ModEnums.FieldType.NUMERIC));
                     Lst.Add(new CLS_FieldValues("prioridad", rutasolicitudes.prioridad.ToString().Trim(), ModEnums.FieldType.NUMERIC));
-                    Lst.Add(new CLS_FieldValues("resultado", rutasolicitudes.resultado, ModEnums.FieldType.TEXT));
+                    Lst.Add(new CLS_FieldValues("resultado", rutasolicitudes.resultado, ModEnums.FieldType.Text));
                     Lst.Add(new CLS_FieldValues("intentos", rutasolicitudes.intentos.ToString().Trim(), ModEnums.FieldType.NUMERIC));
                    
                     if (!string.IsNullOrEmpty(this.HeaderTableName))

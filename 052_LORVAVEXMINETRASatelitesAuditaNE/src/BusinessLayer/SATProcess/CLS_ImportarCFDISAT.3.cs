@@ -16,7 +16,7 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using SATDownloader.Core;
 using SATDownloader.Core.EntityObjects;
 using System;

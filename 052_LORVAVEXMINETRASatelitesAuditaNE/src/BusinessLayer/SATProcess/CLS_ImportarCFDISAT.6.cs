@@ -10,7 +10,7 @@ using SpreadsheetGear;
 using CFDLib;
 
 using LORVAVEX.EVRERA;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Books;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;

@@ -12,7 +12,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
     using LORVAVEX.MINETRA.Satelites.Guardata.Core;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
 
     /// <summary>
     /// Business logic for checking stored invoices against the tax authority and flagging cancelled

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System.Data.SqlClient;
 using System.Data;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
@@ -493,7 +493,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                             // request id.
                             if (Convert.ToInt32(dtqananleerconacciones.Rows[Index]["Status"]) != 1)
                             {
-                                dtqananleerconacciones.Rows[Index]["Accion"] = Enum.GetName(typeof(LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus), Convert.ToInt32(dtSolicitudInfoEstatus.Rows[IndexInicialitacion]["EstatusAuditanet"]));
+                                dtqananleerconacciones.Rows[Index]["Accion"] = Enum.GetName(typeof(SolicitudSAT.Status), Convert.ToInt32(dtSolicitudInfoEstatus.Rows[IndexInicialitacion]["EstatusAuditanet"]));
                             }
                             dtqananleerconacciones.Rows[Index]["idsolicitud"] = dtSolicitudInfoEstatus.Rows[IndexInicialitacion]["idsolicitud"];
                             Index++;

@@ -137,7 +137,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 // isRecovering is reset to false in Execute_Descarga, so on success the status set
                 // here is always DescargaCompleta.
-                ChangeEstatus(ref _WSSolicitudDataSet, isRecovering ? CLS_SolicitudInfo.Estatus.Descargada : CLS_SolicitudInfo.Estatus.DescargaCompleta);
+                ChangeEstatus(ref _WSSolicitudDataSet, isRecovering ? SolicitudSAT.Status.Descargada : SolicitudSAT.Status.DescargaCompleta);
                 LoadData();
 
                 Processing = false;
@@ -148,29 +148,29 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 switch (_WSSolicitudDataSet.EstatusAuditaNET)
                 {
-                    case CLS_SolicitudInfo.Estatus.Descargando:
-                        _WSSolicitudDataSet.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.DescargaFallida;
+                    case SolicitudSAT.Status.Descargando:
+                        _WSSolicitudDataSet.EstatusAuditaNET = SolicitudSAT.Status.DescargaFallida;
                         ChangeStatusProgress(0, 0, "Error", ex.Message);
                         break;
-                    case CLS_SolicitudInfo.Estatus.Extrayendo:
-                        _WSSolicitudDataSet.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ExtraccionFallida;
+                    case SolicitudSAT.Status.Extrayendo:
+                        _WSSolicitudDataSet.EstatusAuditaNET = SolicitudSAT.Status.ExtraccionFallida;
                         break;
-                    case CLS_SolicitudInfo.Estatus.Importando:
-                        _WSSolicitudDataSet.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ImportacionFallida;
+                    case SolicitudSAT.Status.Importando:
+                        _WSSolicitudDataSet.EstatusAuditaNET = SolicitudSAT.Status.ImportacionFallida;
                         break;
-                    case CLS_SolicitudInfo.Estatus.Recuperando:
-                        _WSSolicitudDataSet.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.RecuperacionFallida;
+                    case SolicitudSAT.Status.Recuperando:
+                        _WSSolicitudDataSet.EstatusAuditaNET = SolicitudSAT.Status.RecuperacionFallida;
                         break;
                 }
 
-                if (_WSSolicitudDataSet.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.DescargaFallida)
+                if (_WSSolicitudDataSet.EstatusAuditaNET == SolicitudSAT.Status.DescargaFallida)
                 {
                     // The verification call may change the status to Vencida; any other outcome is
                     // forced back to DescargaFallida.
                     CLS_SATWSProcess.VerifyRequestWSSAT(ref _WSSolicitudDataSet);
-                    if (_WSSolicitudDataSet.EstatusAuditaNET != CLS_SolicitudInfo.Estatus.Vencida)
+                    if (_WSSolicitudDataSet.EstatusAuditaNET != SolicitudSAT.Status.Vencida)
                     {
-                        _WSSolicitudDataSet.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.DescargaFallida;
+                        _WSSolicitudDataSet.EstatusAuditaNET = SolicitudSAT.Status.DescargaFallida;
                     }
 
                     // A message containing "72hrs." sends the request back to Aceptada when its
@@ -190,7 +190,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                     // within the window until 10:00 on day 4.
                                     if (Convert.ToDateTime(bk.HeaderTable.Rows[0]["FHA_ALTA"]).AddSeconds(259200) >= new DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, DateTime.Now.Second))
                                     {
-                                        _WSSolicitudDataSet.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Aceptada;
+                                        _WSSolicitudDataSet.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                                     }
                                 }
                             }
@@ -247,10 +247,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             // After a failure only the same phase may be retried; a request whose status is
             // ExtraccionFallida, ImportacionFallida or RecuperacionFallida skips the download and
             // returns an empty list.
-            if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, CLS_SolicitudInfo.Estatus.Descargando))
+            if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, SolicitudSAT.Status.Descargando))
             {
                 ChangeStatusProgress(progressIndex, 0, "En Proceso", "Descargando...");
-                ChangeEstatus(ref _SolicitudInfo, CLS_SolicitudInfo.Estatus.Descargando);
+                ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Descargando);
 
                 var resultDataSet = new List<CLS_DescargaInfo>();
                 CLS_Verificacion_BAL ver = new CLS_Verificacion_BAL();
@@ -315,28 +315,28 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             return FilePaths;
         }
 
-        private bool CanExecuteStep(CLS_SolicitudInfo.Estatus Current, CLS_SolicitudInfo.Estatus Next)
+        private bool CanExecuteStep(SolicitudSAT.Status Current, SolicitudSAT.Status Next)
         {
             switch (Current)
             {
-                case CLS_SolicitudInfo.Estatus.DescargaFallida:
-                    return Next == CLS_SolicitudInfo.Estatus.Descargando;
-                case CLS_SolicitudInfo.Estatus.ExtraccionFallida:
-                    return Next == CLS_SolicitudInfo.Estatus.Extrayendo;
-                case CLS_SolicitudInfo.Estatus.ImportacionFallida:
-                    return Next == CLS_SolicitudInfo.Estatus.Importando;
-                case CLS_SolicitudInfo.Estatus.RecuperacionFallida:
-                    return Next == CLS_SolicitudInfo.Estatus.Recuperando;
+                case SolicitudSAT.Status.DescargaFallida:
+                    return Next == SolicitudSAT.Status.Descargando;
+                case SolicitudSAT.Status.ExtraccionFallida:
+                    return Next == SolicitudSAT.Status.Extrayendo;
+                case SolicitudSAT.Status.ImportacionFallida:
+                    return Next == SolicitudSAT.Status.Importando;
+                case SolicitudSAT.Status.RecuperacionFallida:
+                    return Next == SolicitudSAT.Status.Recuperando;
                 default:
                     return true;
             }
         }
 
-        private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, CLS_SolicitudInfo.Estatus WsEstatus)
+        private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, SolicitudSAT.Status WsEstatus)
         {
             // Captured before the status changes; only requests that were waiting for download or
             // recovery have their priority removed after saving.
-            var EraEspera = _WSSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EsperaDescarga || _WSSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EsperaRecuperacion;
+            var EraEspera = _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion;
             _WSSolicitud.EstatusAuditaNET = WsEstatus;
             SATSolicitudBAL.Save(_WSSolicitud);
 

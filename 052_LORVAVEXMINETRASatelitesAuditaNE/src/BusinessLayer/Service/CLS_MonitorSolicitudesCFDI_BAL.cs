@@ -162,11 +162,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         var tempREquestSAT = new CLS_Solicitud_BAL().GetEntityObject(item.NumDocSolicitud, ConnectionString);
                         // Terminada is kept here as well as Descargando, so a finished request
                         // keeps holding a download slot until its status becomes Descargada.
-                        if (tempREquestSAT.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Descargando || tempREquestSAT.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Terminada)
+                        if (tempREquestSAT.EstatusAuditaNET == SolicitudSAT.Status.Descargando || tempREquestSAT.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                         {
                             NewDescargando.Add(item);
                         }
-                        else if (tempREquestSAT.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Descargada)
+                        else if (tempREquestSAT.EstatusAuditaNET == SolicitudSAT.Status.Descargada)
                         {
                             if (SATWSMonitor.EnEsperaImportacion == null)
                             {
@@ -239,7 +239,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         string ConnectionString = BLProject.GetConnectionStringsObject(ProjectInfo).SystemConnectionString;
                         VerifySelectProject(item.IdProyecto);
                         CLS_SolicitudInfo tempREquestSAT = new CLS_Solicitud_BAL().GetEntityObject(item.NumDocSolicitud, ConnectionString);
-                        if (tempREquestSAT.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Extrayendo || tempREquestSAT.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Importando || tempREquestSAT.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Descargada)
+                        if (tempREquestSAT.EstatusAuditaNET == SolicitudSAT.Status.Extrayendo || tempREquestSAT.EstatusAuditaNET == SolicitudSAT.Status.Importando || tempREquestSAT.EstatusAuditaNET == SolicitudSAT.Status.Descargada)
                         {
                             NewImportando.Add(item);
                         }
@@ -466,7 +466,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     // A request already Terminada is not verified again; if it is not in the
                     // download queue, it is set back to Aceptada so a later pass verifies it and
                     // queues it again.
-                    if (iSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Terminada)
+                    if (iSolicitud.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                     {
                         MonitorSAT monitorSAT = MonitorSAT.LoadFromFile(MonitorConfigPath);
                         if (monitorSAT.EnEsperaDescarga == null)
@@ -475,8 +475,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         }
                         if (!monitorSAT.EnEsperaDescarga.Exists(x => x.IdSolicitudSAT == iSolicitud.IdSolicitud))
                         {
-                            iSolicitud.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Aceptada;
-                            iSolicitud.DescEstatusAuditaNET = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), iSolicitud.EstatusAuditaNET);
+                            iSolicitud.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
+                            iSolicitud.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), iSolicitud.EstatusAuditaNET);
                             CLS_Solicitud_BAL objRequestBAL_ = new CLS_Solicitud_BAL();
                             objRequestBAL_.Save(iSolicitud);
                         }
@@ -490,7 +490,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     {
                         throw new Exception("No se pudo obtener respuesta");
                     }
-                    if (iSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Terminada)
+                    if (iSolicitud.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                     {
                         CLS_Verificacion_BAL BLVerification = new CLS_Verificacion_BAL();
                         BLVerification.Save(oVerificacionInfo);
@@ -532,7 +532,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                             }
                         }
                     }
-                    else if (iSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Aceptada)
+                    else if (iSolicitud.EstatusAuditaNET == SolicitudSAT.Status.Aceptada)
                     {
                         // HorasDeVida of zero or less disables expiry; otherwise an accepted
                         // request older than that many hours becomes NoRespondida, e.g. 72 hours
@@ -542,11 +542,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         {
                             if ((DateTime.Now - iSolicitud.FechaSolicitud).TotalHours > HourLife)
                             {
-                                iSolicitud.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.NoRespondida;
+                                iSolicitud.EstatusAuditaNET = SolicitudSAT.Status.NoRespondida;
                             }
                         }
                     }
-                    iSolicitud.DescEstatusAuditaNET = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), iSolicitud.EstatusAuditaNET);
+                    iSolicitud.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), iSolicitud.EstatusAuditaNET);
                     // Every verified request counts one more verification and is saved, whatever
                     // its new status.
                     iSolicitud.NumVerificaciones++;

@@ -6,7 +6,7 @@ using System.Data;
 using System.Collections;
 using System.Text;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -4,7 +4,7 @@ using System.Linq;
 using System.Text;
 using System.Data;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Paper;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
@@ -277,7 +277,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     // DateTime values are sent as text produced with the current culture. An unset
                     // date goes in as DateTime.MinValue's text, which matches what the reader
                     // produces for an empty date.
-                    lstPaperVals.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     lstPaperVals.Add(new CLS_FieldValues("BatchNumber", PaperInfo.BatchNumber.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("CompanyCode",PaperInfo.CompanyCode ,LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("CompanyName",PaperInfo.CompanyName,LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
@@ -299,7 +299,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     lstPaperVals.Add(new CLS_FieldValues("CfdiPaymentTerms",PaperInfo.CfdiPaymentTerms,LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
 
                     lstPaperVals.Add(new CLS_FieldValues("CfdiNumRegistroSAP", PaperInfo.CfdiNumRegistroSAP, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));                    
-                    lstPaperVals.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
 
                     lstPaperVals.Add(new CLS_FieldValues("PaymentBanckName", PaperInfo.PaymentBanckName, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentUUID", PaperInfo.PaymentUUID, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
@@ -307,7 +307,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     lstPaperVals.Add(new CLS_FieldValues("PaymentMoneda", PaperInfo.PaymentMoneda, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentTipodeCambio", PaperInfo.PaymentTipodeCambio.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentNumRegistroSAP", PaperInfo.PaymentNumRegistroSAP, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
-                    lstPaperVals.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     // Factura is a string, so calling ToString on it throws when it is null. That
                     // exception is then rewrapped by the catch below.
                     lstPaperVals.Add(new CLS_FieldValues("Factura", PaperInfo.Factura.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
@@ -353,7 +353,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     // Values are copied as text straight from the source row. A DBNull cell
                     // becomes an empty string, so this overload never sends the DateTime.MinValue
                     // placeholder that the entity overload uses.
-                    lstPaperVals.Add(new CLS_FieldValues("ReceptionDate", nRow["ReceptionDate"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("ReceptionDate", nRow["ReceptionDate"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     lstPaperVals.Add(new CLS_FieldValues("BatchNumber", nRow["BatchNumber"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("CompanyCode", nRow["CompanyCode"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("CompanyName", nRow["CompanyName"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
@@ -374,14 +374,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     lstPaperVals.Add(new CLS_FieldValues("CfdiPaymentTerms", nRow["CfdiPaymentTerms"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
 
                     lstPaperVals.Add(new CLS_FieldValues("CfdiNumRegistroSAP", nRow["CfdiNumRegistroSAP"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
-                    lstPaperVals.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", nRow["CfdiFechaRegistroSAP"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", nRow["CfdiFechaRegistroSAP"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentBanckName", nRow["PaymentBanckName"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentUUID", nRow["PaymentUUID"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentMontoTotal", nRow["PaymentMontoTotal"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentMoneda", nRow["PaymentMoneda"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentTipodeCambio", nRow["PaymentTipodeCambio"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentNumRegistroSAP", nRow["PaymentNumRegistroSAP"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
-                    lstPaperVals.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", nRow["PaymentFechaRegistroSAP"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", nRow["PaymentFechaRegistroSAP"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     lstPaperVals.Add(new CLS_FieldValues("Factura", nRow["Factura"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
 
                     // This overload behaves like the entity insert: it returns 0 when the row is
@@ -417,7 +417,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                 {
                     List<CLS_FieldValues> lstPaperVals = new List<CLS_FieldValues>();
                     lstPaperVals.Add(new CLS_FieldValues("DocumentCode", PaperInfo.DocumentCode, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
-                    lstPaperVals.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     lstPaperVals.Add(new CLS_FieldValues("BatchNumber", PaperInfo.BatchNumber.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("CompanyCode", PaperInfo.CompanyCode, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("CompanyName", PaperInfo.CompanyName, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
@@ -437,14 +437,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     lstPaperVals.Add(new CLS_FieldValues("CfdiPaymentTerms", PaperInfo.CfdiPaymentTerms, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
 
                     lstPaperVals.Add(new CLS_FieldValues("CfdiNumRegistroSAP", PaperInfo.CfdiNumRegistroSAP, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
-                    lstPaperVals.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentBanckName", PaperInfo.PaymentBanckName, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentUUID", PaperInfo.PaymentUUID, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentMontoTotal", PaperInfo.PaymentMontoTotal.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentMoneda", PaperInfo.PaymentMoneda, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentTipodeCambio", PaperInfo.PaymentTipodeCambio.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERIC));
                     lstPaperVals.Add(new CLS_FieldValues("PaymentNumRegistroSAP", PaperInfo.PaymentNumRegistroSAP, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
-                    lstPaperVals.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATETIME));
+                    lstPaperVals.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime));
                     lstPaperVals.Add(new CLS_FieldValues("Factura", PaperInfo.Factura.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CHAR));
 
                     HeaderTableName = new CLS_MAESTRA()

@@ -13,7 +13,7 @@ using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Paper;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 #endregion Using
 
@@ -416,7 +416,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     //Lista de campos/valores para insertar en la N maestra
                     List<CLS_FieldValues> fieldValList = new List<CLS_FieldValues>();
                     fieldValList.Add(new CLS_FieldValues("DocumentCode", PaperInfo.DocumentCode, ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("BatchNumber", PaperInfo.BatchNumber.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CompanyCode", PaperInfo.CompanyCode, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CompanyName", PaperInfo.CompanyName, ModEnums.FieldType.STRING));
@@ -435,14 +435,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     fieldValList.Add(new CLS_FieldValues("fdiTaxCode", PaperInfo.CfdiTaxCode.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiPaymentTerms", PaperInfo.CfdiPaymentTerms, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiNumRegistroSAP", PaperInfo.CfdiNumRegistroSAP, ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("PaymentBanckName", PaperInfo.PaymentBanckName, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentUUID", PaperInfo.PaymentUUID, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentMontoTotal", PaperInfo.PaymentMontoTotal.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentMoneda", PaperInfo.PaymentMoneda, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentTipodeCambio", PaperInfo.PaymentTipodeCambio.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentNumRegistroSAP", PaperInfo.PaymentNumRegistroSAP, ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("ProfitCenter", PaperInfo.ProfitCenter.ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("InvoiceDocNum", PaperInfo.InvoiceDocNum.ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("MotivoCambio", PaperInfo.MotivoCambio.ToString(), ModEnums.FieldType.STRING));
@@ -478,7 +478,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     //Lista de campos/valores para insertar en la tabla de complementos de pago
                     List<CLS_FieldValues> fieldValList = new List<CLS_FieldValues>();
                     fieldValList.Add(new CLS_FieldValues("DocumentCode", nRow["DocumentCode"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", nRow["ReceptionDate"].ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", nRow["ReceptionDate"].ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("BatchNumber", nRow["BatchNumber"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CompanyCode", nRow["CompanyCode"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CompanyName", nRow["CompanyName"].ToString(), ModEnums.FieldType.STRING));
@@ -497,14 +497,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     fieldValList.Add(new CLS_FieldValues("fdiTaxCode", nRow["fdiTaxCode"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiPaymentTerms", nRow["CfdiPaymentTerms"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiNumRegistroSAP", nRow["CfdiNumRegistroSAP"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", nRow["CfdiFechaRegistroSAP"].ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", nRow["CfdiFechaRegistroSAP"].ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("PaymentBanckName", nRow["PaymentBanckName"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentUUID", nRow["PaymentUUID"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentMontoTotal", nRow["PaymentMontoTotal"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentMoneda", nRow["PaymentMoneda"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentTipodeCambio", nRow["PaymentTipodeCambio"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentNumRegistroSAP", nRow["PaymentNumRegistroSAP"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", nRow["PaymentFechaRegistroSAP"].ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", nRow["PaymentFechaRegistroSAP"].ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("ProfitCenter", nRow["ProfitCenter"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("InvoiceDocNum", nRow["InvoiceDocNum"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("MotivoCambio", nRow["MotivoCambio"].ToString(), ModEnums.FieldType.STRING));
@@ -540,7 +540,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     //Lista de campos/valores para insertar en la N maestra
                     List<CLS_FieldValues> fieldValList = new List<CLS_FieldValues>();
                     fieldValList.Add(new CLS_FieldValues("DocumentCode", PaperInfo.DocumentCode, ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", PaperInfo.ReceptionDate.ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("BatchNumber", PaperInfo.BatchNumber.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CompanyCode", PaperInfo.CompanyCode, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CompanyName", PaperInfo.CompanyName, ModEnums.FieldType.STRING));
@@ -559,14 +559,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     fieldValList.Add(new CLS_FieldValues("fdiTaxCode", PaperInfo.CfdiTaxCode.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiPaymentTerms", PaperInfo.CfdiPaymentTerms, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiNumRegistroSAP", PaperInfo.CfdiNumRegistroSAP, ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", PaperInfo.CfdiFechaRegistroSAP.ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("PaymentBanckName", PaperInfo.PaymentBanckName, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentUUID", PaperInfo.PaymentUUID, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentMontoTotal", PaperInfo.PaymentMontoTotal.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentMoneda", PaperInfo.PaymentMoneda, ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentTipodeCambio", PaperInfo.PaymentTipodeCambio.ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentNumRegistroSAP", PaperInfo.PaymentNumRegistroSAP, ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", PaperInfo.PaymentFechaRegistroSAP.ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("ProfitCenter", PaperInfo.ProfitCenter.ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("InvoiceDocNum", PaperInfo.InvoiceDocNum.ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("MotivoCambio", PaperInfo.MotivoCambio.ToString(), ModEnums.FieldType.STRING));
@@ -604,7 +604,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     //Lista de campos/valores para insertar en la tabla de complementos de pago
                     List<CLS_FieldValues> fieldValList = new List<CLS_FieldValues>();
                     fieldValList.Add(new CLS_FieldValues("DocumentCode", nRow["DocumentCode"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", nRow["ReceptionDate"].ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("ReceptionDate", nRow["ReceptionDate"].ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("BatchNumber", nRow["BatchNumber"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CompanyCode", nRow["CompanyCode"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CompanyName", nRow["CompanyName"].ToString(), ModEnums.FieldType.STRING));
@@ -623,14 +623,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     fieldValList.Add(new CLS_FieldValues("fdiTaxCode", nRow["fdiTaxCode"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiPaymentTerms", nRow["CfdiPaymentTerms"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiNumRegistroSAP", nRow["CfdiNumRegistroSAP"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", nRow["CfdiFechaRegistroSAP"].ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiFechaRegistroSAP", nRow["CfdiFechaRegistroSAP"].ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("PaymentBanckName", nRow["PaymentBanckName"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentUUID", nRow["PaymentUUID"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentMontoTotal", nRow["PaymentMontoTotal"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentMoneda", nRow["PaymentMoneda"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("PaymentTipodeCambio", nRow["PaymentTipodeCambio"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("PaymentNumRegistroSAP", nRow["PaymentNumRegistroSAP"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", nRow["PaymentFechaRegistroSAP"].ToString(), ModEnums.FieldType.DATE));
+                    fieldValList.Add(new CLS_FieldValues("PaymentFechaRegistroSAP", nRow["PaymentFechaRegistroSAP"].ToString(), ModEnums.FieldType.Date));
                     fieldValList.Add(new CLS_FieldValues("ProfitCenter", nRow["ProfitCenter"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("InvoiceDocNum", nRow["InvoiceDocNum"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("MotivoCambio", nRow["MotivoCambio"].ToString(), ModEnums.FieldType.STRING));

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Data;
 using System.Data.SqlClient;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 using LORVAVEX.EVRERA.DATA.PROVIDERS;
 using CFDlibSerializer.Entities.Cfd40;

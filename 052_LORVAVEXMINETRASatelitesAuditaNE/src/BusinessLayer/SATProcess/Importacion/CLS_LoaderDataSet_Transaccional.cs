@@ -11,7 +11,7 @@ using LORVAVEX.MINETRA.CFD.Serialization.CFDV32;
 using LORVAVEX.MINETRA.CFD.Serialization.CFDV31;
 using LORVAVEX.MINETRA.Certificados;
 using LORVAVEX.MINETRA.Conexion;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 using LORVAVEX.MINETRA.Base;
 using LORVAVEX.MINETRA.Formularios;

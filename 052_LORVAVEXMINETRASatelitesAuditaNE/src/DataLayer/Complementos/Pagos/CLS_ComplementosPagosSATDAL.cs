@@ -27,7 +27,7 @@ using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.CORE.Foundation;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA.GLOBAL.USER;
 using DefaultBooks = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 

@@ -1,7 +1,7 @@
 using System;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.SATProcessWS;
 using System.ServiceModel;
-using PROCNASA.BusinessLayer;
+using LORVAVEX.EVRERA.BusinessLayer;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 {
