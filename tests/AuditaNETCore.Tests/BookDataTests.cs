@@ -1,0 +1,92 @@
+using System;
+using System.IO;
+using LORVAVEX.EVRERA;
+using LORVAVEX.EVRERA.BusinessLayer;
+using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69;
+using Xunit;
+
+namespace AuditaNETCore.Tests
+{
+    /// <summary>
+    /// The library's jobs that run without Guardata.Core, against the SQL Server stand-in: the
+    /// checks before an export to a Zalbeno database and the history of the Art. 69 / 69-B list checks.
+    /// </summary>
+    public class BookDataTests : IClassFixture<BookDataTests.Server>
+    {
+        public sealed class Server : IDisposable
+        {
+            public readonly SqlServerStandIn StandIn = new SqlServerStandIn();
+            public void Dispose() { StandIn.Dispose(); }
+        }
+
+        private readonly SqlServerStandIn standIn;
+
+        public BookDataTests(Server server)
+        {
+            standIn = server.StandIn;
+            var config = new CLS_Config99("Lorvavex", Path.GetTempPath());
+            config.SystemConnectionString = standIn.ConnectionString("System");
+            GLOBAL.CONFIG = config;
+        }
+
+        [Fact]
+        public void ZalbenoExportChecksTheGroupCatalogue()
+        {
+            // the stand-in holds the databases of database/; one of them plays the Zalbeno database
+            string cs = standIn.ConnectionString("DbMinetra");
+            var export = new CLS_ExportarZalbeno_BAL();
+
+            // no group catalogue: not reachable and not empty
+            Assert.False(export.VerificaConexionZalbeno(cs));
+            Assert.False(export.CompruebaBaseVaciaZalbeno(cs));
+
+            SqlHelper.ExecuteNonQuery("CREATE TABLE dbCAT_GRUPOS (CLAVE varchar(20), NOMBRE varchar(50))", cs);
+            Assert.True(export.VerificaConexionZalbeno(cs));
+            Assert.True(export.CompruebaBaseVaciaZalbeno(cs));
+
+            SqlHelper.ExecuteNonQuery("INSERT INTO dbCAT_GRUPOS (CLAVE, NOMBRE) VALUES ('VTA001', 'Ventas')", cs);
+            Assert.False(export.CompruebaBaseVaciaZalbeno(cs));
+
+            // the group the XML import creates marks a base that holds only imported data
+            SqlHelper.ExecuteNonQuery("INSERT INTO dbCAT_GRUPOS (CLAVE, NOMBRE) VALUES ('XML001', 'XML')", cs);
+            Assert.True(export.CompruebaBaseVaciaZalbeno(cs));
+        }
+
+        [Fact]
+        public void Article69VerificationHistoryIsKeptInItsBook()
+        {
+            string cs = GLOBAL.CONFIG.SystemConnectionString;
+            SqlHelper.ExecuteNonQuery("CREATE TABLE HistorialVerificacionArticulo69 ([Num_Doc] INT NOT NULL PRIMARY KEY, [Doc_Cve_Doc] INT NULL, [Dato_Id] INT NULL, [Bok_Cve_Bol] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, "
+                + "FechaVerificacion datetime, TotalVericacion int, CantidadEncontrados int, CantidadRFCProveedores int, TotalComprobantesProveedores int, MontoTotalProveedores float, "
+                + "CantidadRFCClientes int, TotalComprobantesClientes int, MontoTotalClientes float, TotalComprobantes int, MontoTotalFacturas float, Articulo varchar(10), Message varchar(200), Accion varchar(50))", cs);
+            var history = new CLS_HistorialVerificacionArticulo69DAL();
+            var info = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69.CLS_HistorialVerificacionArticulo69Info
+            {
+                FechaVerificacion = new DateTime(2024, 5, 6),
+                TotalVericacion = 3,
+                CantidadEncontrados = 1,
+                CantidadRFCProveedores = 2,
+                MontoTotalProveedores = 1500.5,
+                Articulo = "69B",
+                Message = "1 RFC en la lista",
+                Accion = "Revisar"
+            };
+
+            int id = history.Insert(info);
+            var saved = history.GetEntityObject(id);
+
+            Assert.NotNull(saved);
+            Assert.Equal(new DateTime(2024, 5, 6), saved.FechaVerificacion.Date);
+            Assert.Equal(3, saved.TotalVericacion);
+            Assert.Equal(1500.5, saved.MontoTotalProveedores);
+            Assert.Equal("69B", saved.Articulo);
+            Assert.Equal("Revisar", saved.Accion);
+
+            // a deleted entry is not read back
+            history.Delete(id);
+            Assert.Null(history.GetEntityObject(id));
+        }
+    }
+}
