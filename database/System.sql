@@ -179,3 +179,11 @@ CREATE TABLE [CONF_BLOQ] (
 )
 GO
 
+
+-- Subset configurations by code (CoreFoundation CLS_SubSet), the configuration as XML
+CREATE TABLE SubSets (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Code] NVARCHAR(100) NOT NULL,
+    [Config] NVARCHAR(MAX) NULL
+)
+GO

@@ -11,7 +11,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using System.Text;
 using System.Xml;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.QueryGenerators;
 
 namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 {

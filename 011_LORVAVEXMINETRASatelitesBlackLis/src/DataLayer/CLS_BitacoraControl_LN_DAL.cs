@@ -231,7 +231,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
                     lstfldVals.Add(new CLS_FieldValues("FHA_FIN", BitacoraControl_LN.FHA_FIN.ToString("yyyy-MM-dd HH:mm:ss"), ModEnums.FieldType.Date));
 
-                    lstfldVals.Add(new CLS_FieldValues("Evento", BitacoraControl_LN.Evento, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("Evento", BitacoraControl_LN.Evento, ModEnums.FieldType.STRING));
 
                     int id = BitacoraControl_LN.Articulo;
 
@@ -241,23 +241,23 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
                     lstfldVals.Add(new CLS_FieldValues("TipoAccion", id.ToString().Trim(), ModEnums.FieldType.Number));
 
-                    lstfldVals.Add(new CLS_FieldValues("Estatus", BitacoraControl_LN.Estatus, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("Estatus", BitacoraControl_LN.Estatus, ModEnums.FieldType.STRING));
 
-                    lstfldVals.Add(new CLS_FieldValues("Mensaje", BitacoraControl_LN.Mensaje, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("Mensaje", BitacoraControl_LN.Mensaje, ModEnums.FieldType.STRING));
 
-                    lstfldVals.Add(new CLS_FieldValues("NoControl", BitacoraControl_LN.NoControl, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("NoControl", BitacoraControl_LN.NoControl, ModEnums.FieldType.STRING));
 
                     // The flag is stored as the number 1 or 0. On reading, it is parsed back
                     // through Convert.ToBoolean on the column's string form.
                     lstfldVals.Add(new CLS_FieldValues("CorreoEnviado", (BitacoraControl_LN.CorreoEnviado == true ? 1 : 0).ToString(), ModEnums.FieldType.Number));
 
-                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_SAT_69", BitacoraControl_LN.FHA_CAMBIO_SAT_69, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_SAT_69", BitacoraControl_LN.FHA_CAMBIO_SAT_69, ModEnums.FieldType.STRING));
 
-                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_DOC_69", BitacoraControl_LN.FHA_CAMBIO_DOC_69, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_DOC_69", BitacoraControl_LN.FHA_CAMBIO_DOC_69, ModEnums.FieldType.STRING));
 
-                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_SAT_69B", BitacoraControl_LN.FHA_CAMBIO_SAT_69B, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_SAT_69B", BitacoraControl_LN.FHA_CAMBIO_SAT_69B, ModEnums.FieldType.STRING));
 
-                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_DOC_69B", BitacoraControl_LN.FHA_CAMBIO_DOC_69B, ModEnums.FieldType.String));
+                    lstfldVals.Add(new CLS_FieldValues("FHA_CAMBIO_DOC_69B", BitacoraControl_LN.FHA_CAMBIO_DOC_69B, ModEnums.FieldType.STRING));
 
                     List<List<CLS_FieldValues>> lstDetailList = new List<List<CLS_FieldValues>>();
 
@@ -270,9 +270,9 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                             foreach (CLS_BitacoraControl_LNDET_Info detalle in BitacoraControl_LN.Detalles)
                             {
                                 List<CLS_FieldValues> lstdfldVals = new List<CLS_FieldValues>();
-                                lstdfldVals.Add(new CLS_FieldValues("ArticuloLocal", detalle.ArticuloLocal, ModEnums.FieldType.String));
+                                lstdfldVals.Add(new CLS_FieldValues("ArticuloLocal", detalle.ArticuloLocal, ModEnums.FieldType.STRING));
 
-                                lstdfldVals.Add(new CLS_FieldValues("TipoLocal", detalle.TipoLocal, ModEnums.FieldType.String));
+                                lstdfldVals.Add(new CLS_FieldValues("TipoLocal", detalle.TipoLocal, ModEnums.FieldType.STRING));
 
                                 lstdfldVals.Add(new CLS_FieldValues("TOT_DescargadosLocal", detalle.TOT_DescargadosLocal.ToString().Trim(), ModEnums.FieldType.Number));
 
@@ -334,7 +334,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                        new CLS_FieldValues("Evento", BitacoraControl_LN.Evento, ModEnums.FieldType.String);
+                        new CLS_FieldValues("Evento", BitacoraControl_LN.Evento, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     int id = BitacoraControl_LN.Articulo;
@@ -356,15 +356,15 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("Estatus", BitacoraControl_LN.Estatus, ModEnums.FieldType.String);
+                       new CLS_FieldValues("Estatus", BitacoraControl_LN.Estatus, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("Mensaje", BitacoraControl_LN.Mensaje, ModEnums.FieldType.String);
+                       new CLS_FieldValues("Mensaje", BitacoraControl_LN.Mensaje, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                        new CLS_FieldValues("NoControl", BitacoraControl_LN.NoControl, ModEnums.FieldType.String);
+                        new CLS_FieldValues("NoControl", BitacoraControl_LN.NoControl, ModEnums.FieldType.STRING);
 
                     lstfldVals.Add(fldVals);
 
@@ -373,19 +373,19 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_SAT_69", BitacoraControl_LN.FHA_CAMBIO_SAT_69, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_SAT_69", BitacoraControl_LN.FHA_CAMBIO_SAT_69, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_DOC_69", BitacoraControl_LN.FHA_CAMBIO_DOC_69, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_DOC_69", BitacoraControl_LN.FHA_CAMBIO_DOC_69, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_SAT_69B", BitacoraControl_LN.FHA_CAMBIO_SAT_69B, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_SAT_69B", BitacoraControl_LN.FHA_CAMBIO_SAT_69B, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_DOC_69B", BitacoraControl_LN.FHA_CAMBIO_DOC_69B, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_DOC_69B", BitacoraControl_LN.FHA_CAMBIO_DOC_69B, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     lstDetailList = new List<List<CLS_FieldValues>>();
@@ -397,11 +397,11 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                         lstdfldVals = new List<CLS_FieldValues>();
 
                         fldVals =
-                        new CLS_FieldValues("ArticuloLocal", detalle.ArticuloLocal, ModEnums.FieldType.String);
+                        new CLS_FieldValues("ArticuloLocal", detalle.ArticuloLocal, ModEnums.FieldType.STRING);
                         lstdfldVals.Add(fldVals);
 
                         fldVals =
-                            new CLS_FieldValues("TipoLocal", detalle.TipoLocal, ModEnums.FieldType.String);
+                            new CLS_FieldValues("TipoLocal", detalle.TipoLocal, ModEnums.FieldType.STRING);
                         lstdfldVals.Add(fldVals);
 
                         fldVals =
@@ -465,27 +465,27 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("Estatus", BitacoraControl_LN.Estatus, ModEnums.FieldType.String);
+                       new CLS_FieldValues("Estatus", BitacoraControl_LN.Estatus, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("Mensaje", BitacoraControl_LN.Mensaje, ModEnums.FieldType.String);
+                       new CLS_FieldValues("Mensaje", BitacoraControl_LN.Mensaje, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_SAT_69", BitacoraControl_LN.FHA_CAMBIO_SAT_69, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_SAT_69", BitacoraControl_LN.FHA_CAMBIO_SAT_69, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_DOC_69", BitacoraControl_LN.FHA_CAMBIO_DOC_69, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_DOC_69", BitacoraControl_LN.FHA_CAMBIO_DOC_69, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_SAT_69B", BitacoraControl_LN.FHA_CAMBIO_SAT_69B, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_SAT_69B", BitacoraControl_LN.FHA_CAMBIO_SAT_69B, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     fldVals =
-                       new CLS_FieldValues("FHA_CAMBIO_DOC_69B", BitacoraControl_LN.FHA_CAMBIO_DOC_69B, ModEnums.FieldType.String);
+                       new CLS_FieldValues("FHA_CAMBIO_DOC_69B", BitacoraControl_LN.FHA_CAMBIO_DOC_69B, ModEnums.FieldType.STRING);
                     lstfldVals.Add(fldVals);
 
                     lstDetailList = new List<List<CLS_FieldValues>>();
@@ -495,9 +495,9 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     foreach (var detalle in BitacoraControl_LN.Detalles)
                     {
                         lstdfldVals = new List<CLS_FieldValues>();
-                        lstdfldVals.Add(new CLS_FieldValues("ArticuloLocal", detalle.ArticuloLocal, ModEnums.FieldType.String));
+                        lstdfldVals.Add(new CLS_FieldValues("ArticuloLocal", detalle.ArticuloLocal, ModEnums.FieldType.STRING));
 
-                        lstdfldVals.Add(new CLS_FieldValues("TipoLocal", detalle.TipoLocal, ModEnums.FieldType.String));
+                        lstdfldVals.Add(new CLS_FieldValues("TipoLocal", detalle.TipoLocal, ModEnums.FieldType.STRING));
 
                         lstdfldVals.Add(new CLS_FieldValues("TOT_DescargadosLocal", detalle.TOT_DescargadosLocal.ToString().Trim(), ModEnums.FieldType.Number));
 

@@ -7,7 +7,6 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
     using LORVAVEX.EVRERA.DataAccess;
     using CoreFoundation.Common.DataLayer;
     using CoreFoundation.eBOOK.DataLayer;
-    using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.ModEnums;
     using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects;
 
     /// <summary>

@@ -1,4 +1,4 @@
-Imports LORVAVEX.EVRERA.TcpSocket
+﻿Imports LORVAVEX.EVRERA.TcpSocket
 
 Namespace BusinessLayer
 ''' <summary>
@@ -258,6 +258,20 @@ Public Class CLS_ServerZeroClient
         ''' Procesar Variable
         ''' </summary>
         PROCESAR_VARIABLE = 5
+        ''' <summary>
+        ''' Request types of the SATProcess processes and service (061): presence check, start,
+        ''' close and finish of a process, read/send of the service's data, progress feedback,
+        ''' an on-demand run and a data request.
+        ''' </summary>
+        PING = 6
+        START = 7
+        CLOSE = 8
+        FINISH = 9
+        [GET] = 10
+        SEND = 11
+        FeedBack = 12
+        OnDemmand = 13
+        Data = 14
     End Enum
 
     ''' <summary>

@@ -5,7 +5,6 @@ using System.Globalization;
 using System.Linq;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Digitalizador;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Digitalizador;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.ELogic;
 using LORVAVEX.EVRERA;
 using System.Windows.Forms;
 using System.Diagnostics;

@@ -2,18 +2,14 @@
 
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.GeneralConfig;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Procedures;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Verification;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.GeneralConfig;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.LORVAVEX_EntityObjects;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.ValidateRFCNASA;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.LORVAVEX_BusinessLayer;
-using LORVAVEX.EVRERA.RemotingService;
 using System;
 using System.Collections.Generic;
 using System.Data;

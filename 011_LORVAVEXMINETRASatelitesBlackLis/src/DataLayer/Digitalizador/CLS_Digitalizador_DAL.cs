@@ -4,11 +4,11 @@ using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Digitalizador;
 using LORVAVEX.EVRERA.DataAccess;
 using System.Collections.Generic;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using System.Data;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.CLS_Enums_Info;
+using static LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.CLS_Enums_Info;
 
 namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Digitalizador
 {
@@ -144,18 +144,18 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Digitalizador
                 if (DigitalizadorInfo != null)
                 {
                     var columns = new List<CLS_FieldValues>();
-                    columns.Add(new CLS_FieldValues("Descripcion", DigitalizadorInfo.Descripcion, FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileFullName", DigitalizadorInfo.FileFullName, FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileSizeDoc", DigitalizadorInfo.FileSizeDoc, FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("Descripcion", DigitalizadorInfo.Descripcion, FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileFullName", DigitalizadorInfo.FileFullName, FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileSizeDoc", DigitalizadorInfo.FileSizeDoc, FieldType.CADENA));
                     columns.Add(new CLS_FieldValues("FileDataId", DigitalizadorInfo.FileDataId.ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("RFC", DigitalizadorInfo.RFC, FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("RFC", DigitalizadorInfo.RFC, FieldType.CADENA));
                     // The flag is stored as 1 or 0, which GetEntityObject reads back as a boolean.
                     columns.Add(new CLS_FieldValues("Tipo_Articulo", Convert.ToInt32(DigitalizadorInfo.TipoArticulo).ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("Observaciones", DigitalizadorInfo.Observaciones, FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("Observaciones", DigitalizadorInfo.Observaciones, FieldType.CADENA));
                     columns.Add(new CLS_FieldValues("DocId", DigitalizadorInfo.DocId.ToString(), FieldType.Valores));
                     columns.Add(new CLS_FieldValues("BookId", DigitalizadorInfo.BookId.ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("FileName", DigitalizadorInfo.FileName, FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileType", DigitalizadorInfo.FileType, FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("FileName", DigitalizadorInfo.FileName, FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileType", DigitalizadorInfo.FileType, FieldType.CADENA));
                     var objHeader = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     strTable = objHeader.GetHeaderTableName("BookNameOfDigitalization");
                     // Returns 0 when the object is null or no table is configured for
@@ -182,20 +182,20 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Digitalizador
                 if (nRow != null)
                 {
                     var columns = new List<CLS_FieldValues>();
-                    columns.Add(new CLS_FieldValues("Descripcion", nRow["Descripcion"].ToString(), FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileFullName", nRow["FileFullName"].ToString(), FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileSizeDoc", nRow["FileSizeDoc"].ToString(), FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("Descripcion", nRow["Descripcion"].ToString(), FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileFullName", nRow["FileFullName"].ToString(), FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileSizeDoc", nRow["FileSizeDoc"].ToString(), FieldType.CADENA));
                     columns.Add(new CLS_FieldValues("FileDataId", nRow["FileDataId"].ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("RFC", nRow["RFC"].ToString(), FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("RFC", nRow["RFC"].ToString(), FieldType.CADENA));
                     // Tipo_Articulo must not be DBNull here, since Convert.ToBoolean throws on it.
                     // The other columns turn DBNull into an empty string. Every listed column must
                     // exist in the row.
                     columns.Add(new CLS_FieldValues("Tipo_Articulo", Convert.ToInt32(Convert.ToBoolean(nRow["Tipo_Articulo"])).ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("Observaciones", nRow["Observaciones"].ToString(), FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("Observaciones", nRow["Observaciones"].ToString(), FieldType.CADENA));
                     columns.Add(new CLS_FieldValues("DocId", nRow["DocId"].ToString(), FieldType.Valores));
                     columns.Add(new CLS_FieldValues("BookId", nRow["BookId"].ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("FileName", nRow["FileName"].ToString(), FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileType", nRow["FileType"].ToString(), FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("FileName", nRow["FileName"].ToString(), FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileType", nRow["FileType"].ToString(), FieldType.CADENA));
                     var objHeader = new CLS_MAESTRA();
                     objHeader.ConnectionString = ConnectionString;
                     strTable = objHeader.GetHeaderTableName("BookNameOfDigitalization");
@@ -222,17 +222,17 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Digitalizador
                 if (DigitalizadorInfo != null)
                 {
                     var columns = new List<CLS_FieldValues>();
-                    columns.Add(new CLS_FieldValues("Descripcion", DigitalizadorInfo.Descripcion, FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileFullName", DigitalizadorInfo.FileFullName, FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileSizeDoc", DigitalizadorInfo.FileSizeDoc.ToString(), FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("Descripcion", DigitalizadorInfo.Descripcion, FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileFullName", DigitalizadorInfo.FileFullName, FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileSizeDoc", DigitalizadorInfo.FileSizeDoc.ToString(), FieldType.CADENA));
                     columns.Add(new CLS_FieldValues("FileDataId", DigitalizadorInfo.FileDataId.ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("RFC", DigitalizadorInfo.RFC, FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("RFC", DigitalizadorInfo.RFC, FieldType.CADENA));
                     columns.Add(new CLS_FieldValues("Tipo_Articulo", Convert.ToInt32(DigitalizadorInfo.TipoArticulo).ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("Observaciones", DigitalizadorInfo.Observaciones, FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("Observaciones", DigitalizadorInfo.Observaciones, FieldType.CADENA));
                     columns.Add(new CLS_FieldValues("DocId", DigitalizadorInfo.DocId.ToString(), FieldType.Valores));
                     columns.Add(new CLS_FieldValues("BookId", DigitalizadorInfo.BookId.ToString(), FieldType.Valores));
-                    columns.Add(new CLS_FieldValues("FileName", DigitalizadorInfo.FileName, FieldType.Cadena));
-                    columns.Add(new CLS_FieldValues("FileType", DigitalizadorInfo.FileType, FieldType.Cadena));
+                    columns.Add(new CLS_FieldValues("FileName", DigitalizadorInfo.FileName, FieldType.CADENA));
+                    columns.Add(new CLS_FieldValues("FileType", DigitalizadorInfo.FileType, FieldType.CADENA));
                     var objHeader = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     strTable = objHeader.GetHeaderTableName("BookNameOfDigitalization");
                     // Update returns int.MinValue when the object is null or the table name cannot

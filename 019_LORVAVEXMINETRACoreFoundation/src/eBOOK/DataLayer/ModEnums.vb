@@ -1,4 +1,8 @@
-Namespace eBOOK.DataLayer.ModEnums
+Namespace eBOOK.DataLayer
+    ''' <summary>
+    ''' A module, as its callers use it: C# names ModEnums.FieldType through the eBOOK.DataLayer namespace.
+    ''' </summary>
+    Public Module ModEnums
     ''' <summary>
     ''' The kind of value a CLS_FieldValues carries into a book: text, number, date or yes/no. The
     ''' callers name the same four kinds in many ways; every name is kept, as an alias of its kind.
@@ -40,6 +44,7 @@ Namespace eBOOK.DataLayer.ModEnums
         ID = Text
         IsAlphanumeric = Text
         list = Text
+        ftList = Text
         LongText = Text
         Merge = Text
         NoApply = Text
@@ -56,6 +61,7 @@ Namespace eBOOK.DataLayer.ModEnums
         StringBoolean = Text
         StringType = Text
         Texto = Text
+        _Texto = Text
         TextType = Text
         Txt = Text
         TypeString = Text
@@ -64,6 +70,7 @@ Namespace eBOOK.DataLayer.ModEnums
         varchar = Text
         ''' <summary>Kind 1: numbers; the names after it are the same kind under the names the callers use.</summary>
         Number = 1
+        Valores = Number
         _Money = Number
         _NUMERIC4 = Number
         Campo_Double = Number
@@ -87,6 +94,7 @@ Namespace eBOOK.DataLayer.ModEnums
         FTInteger = Number
         ftNumber = Number
         ftNumero = Number
+        _Numerico = Number
         FTYP_INTEGER = Number
         ImporteML = Number
         [Int] = Number
@@ -124,6 +132,7 @@ Namespace eBOOK.DataLayer.ModEnums
         EckTipDAT = [Date]
         eDate = [Date]
         Fecha = [Date]
+        _Fecha = [Date]
         FECHA_TIEMPO = [Date]
         FechaHora = [Date]
         FieldTypeDate = [Date]
@@ -144,6 +153,8 @@ Namespace eBOOK.DataLayer.ModEnums
         BitType = [Boolean]
         Bool = [Boolean]
         Booleano = [Boolean]
+        ftBoolean = [Boolean]
+        _TrueOrFalse = [Boolean]
         btBit = [Boolean]
         btBoolean = [Boolean]
         ftBit = [Boolean]
@@ -154,4 +165,5 @@ Namespace eBOOK.DataLayer.ModEnums
         Verified = [Boolean]
         YesNo = [Boolean]
     End Enum
+    End Module
 End Namespace

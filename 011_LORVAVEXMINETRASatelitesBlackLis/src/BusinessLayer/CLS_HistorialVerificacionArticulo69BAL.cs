@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
+{
+    public class CLS_HistorialVerificacionArticulo69BAL
+    {
+    }
+}

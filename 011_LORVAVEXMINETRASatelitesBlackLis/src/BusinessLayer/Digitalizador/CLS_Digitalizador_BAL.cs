@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Digitalizador
+{
+    public class CLS_Digitalizador_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.GeneralConfig
+{
+    public class CLS_ConfiguracionLNBAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.Business.Process
+{
+    public class CLS_LorvavexProcess_BAL
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Digitalizador
+{
+    public class CLS_Digitalizador_Info
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.GeneralConfig
+{
+    public class CLS_ConfiguracionLNInfo
+    {
+    }
+}

@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.ValidateSettingsLN
+{
+    public class ConsultaConfiguracionesWS
+    {
+    }
+}

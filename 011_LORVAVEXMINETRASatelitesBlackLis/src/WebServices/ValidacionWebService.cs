@@ -1,0 +1,6 @@
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.ValidateRFCNASA
+{
+    public class ValidacionWebService
+    {
+    }
+}

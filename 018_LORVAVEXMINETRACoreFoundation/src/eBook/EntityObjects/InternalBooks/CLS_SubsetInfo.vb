@@ -1,0 +1,44 @@
+Namespace eBook.EntityObjects.InternalBooks
+
+    ''' <summary>
+    ''' A subset: a list screen over a report or view, with its buttons and the processes it can
+    ''' start on the selected rows.
+    ''' </summary>
+    <Serializable()>
+    Public Class CLS_SubsetInfo
+
+        Public Enum eSubSetSourceType
+            FomratoCrystalReports
+        End Enum
+
+        Public Property Id As Integer
+        Public Property Code As String = String.Empty
+        Public Property Title As String = String.Empty
+        Public Property SourceId As Integer
+        Public Property SourceType As eSubSetSourceType
+        Public Property SourceDetail As Boolean
+        Public Property SourceIdDetail As Integer
+        Public Property SourceTypeDetail As eSubSetSourceType
+        Public Property RelationShipFieldEnc As String = String.Empty
+        Public Property RelationShipFieldDet As String = String.Empty
+        Public Property AllowEdit As Boolean
+        Public Property AllowNew As Boolean
+        Public Property MultiSelect As Boolean
+        Public Property DisplayEmailButton As Boolean
+        Public Property DisplayExcelButton As Boolean
+        Public Property DisplayPreviewButton As Boolean
+        Public Property Processes As New List(Of CLS_SubsetProcessInfo)
+
+    End Class
+
+    ''' <summary>A process a subset starts: a program with its parameters.</summary>
+    <Serializable()>
+    Public Class CLS_SubsetProcessInfo
+        Public Property ProcessName As String = String.Empty
+        Public Property FullPath As String = String.Empty
+        Public Property Parameters As String = String.Empty
+        Public Property UpdateAfterExecution As Boolean
+        Public Property Visible As Boolean
+    End Class
+
+End Namespace
