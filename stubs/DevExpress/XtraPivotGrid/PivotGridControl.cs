@@ -56,7 +56,7 @@ namespace DevExpress.XtraPivotGrid
         public event PivotCustomDrawCellEventHandler CustomDrawCell;
         public event PivotCellDisplayTextEventHandler CustomCellDisplayText;
         public event PivotCellEventHandler CellDoubleClick;
-        public event PivotCellEventHandler CellClick;
+        internal event PivotCellEventHandler CellClick;
         public event EventHandler FocusedCellChanged;
         public event PivotFieldDisplayTextEventHandler FieldValueDisplayText;
         public event PivotCellValueEventHandler CustomCellValue;
@@ -285,6 +285,8 @@ namespace DevExpress.XtraPivotGrid
             Shown(out headers, out rows);
             XtraPrinting.TablePrinter.Preview(Text, headers, rows);
         }
+
+        public void ExportToPdf(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); XtraPrinting.TablePrinter.WritePdf(filePath, h, r); }
 
     }
 }
