@@ -108,8 +108,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
             foreach (string name in Numbers)
                 values.Add(new CLS_FieldValues(name, Convert.ToString(typeof(CLS_HistorialVerificacionArticulo69Info).GetProperty(name).GetValue(Info), System.Globalization.CultureInfo.InvariantCulture), ModEnums.FieldType.Number));
             if (Info.Id > 0)
-                return Functions.UpdateinBook(BookName, values, null, Info.Id, ConnectionString);
-            Info.Id = Functions.InsertinBook(BookName, values, null, ConnectionString);
+                return CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, values, null, Info.Id, ConnectionString);
+            Info.Id = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, values, null, ConnectionString);
             return Info.Id;
         }
 

@@ -35,5 +35,27 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
     public static class param
     {
         public const string TableName = "PARAM";
+        /// <summary>What the grid procedures load (CLS_Enums_Info.LoadType).</summary>
+        public const string ID_TMPVERIFICA = "@ID_TMPVERIFICA";
+        /// <summary>The user of RFCArticulo69B, as the procedure declares it.</summary>
+        public const string User = "@Usuario";
+    }
+
+    /// <summary>The origin parameter (suppliers or clients) of the grid procedures.</summary>
+    public static class Origin
+    {
+        public const string ColumnName = "@Origen";
+    }
+
+    /// <summary>The procedure that loads the individual-list grid of the 69-B check (not in the repository).</summary>
+    public static class LoadGridIndividualA69
+    {
+        public const string ProcedureName = "LoadGridIndividualA69";
+    }
+
+    /// <summary>The procedure that loads the general-list grid of the 69-B check (not in the repository).</summary>
+    public static class LoadGridGeneralA69
+    {
+        public const string ProcedureName = "LoadGridGeneralA69";
     }
 }

@@ -11,6 +11,7 @@ using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.GeneralConfig;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.DataAccess;
+using Funciones = LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones.Funciones;
 
 namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 {
@@ -591,8 +592,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
             String Query = String.Empty;
 
-            // FromCHK selects the _CHECK variant of the script.
-            Query = (FromCHK ? ProcedureInsertBookA69_CHECK() : ProcedureInsertBookA69());
+            Query = ProcedureInsertBookA69();
 
             // Bracketed placeholders are swapped for the resolved table names, and [GLOBAL] is
             // replaced by the literal word GLOBAL.

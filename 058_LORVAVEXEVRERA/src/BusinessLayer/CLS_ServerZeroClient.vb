@@ -272,6 +272,15 @@ Public Class CLS_ServerZeroClient
         FeedBack = 12
         OnDemmand = 13
         Data = 14
+        ''' <summary>
+        ''' Requests to the black-list processes: pause and resume the work, its name, reload the
+        ''' configuration, the step it is on.
+        ''' </summary>
+        PAUSE = 15
+        [RESUME] = 16
+        Name = 17
+        LoadConfig = 18
+        [Step] = 19
     End Enum
 
     ''' <summary>

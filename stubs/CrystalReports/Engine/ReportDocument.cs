@@ -39,6 +39,15 @@ namespace CrystalDecisions.CrystalReports.Engine
             field.CurrentValue = val;
         }
 
+        /// <summary>
+        /// The stand-in renders nothing: it writes an empty file where the export would go, so that
+        /// the caller's job runs on.
+        /// </summary>
+        public void ExportToDisk(ExportFormatType formatType, string fileName)
+        {
+            File.WriteAllBytes(fileName, new byte[0]);
+        }
+
         public void Dispose()
         {
         }

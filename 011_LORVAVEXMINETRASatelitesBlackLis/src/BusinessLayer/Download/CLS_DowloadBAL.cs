@@ -3,6 +3,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.GeneralConfig;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects;
+using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Download;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.GeneralConfig;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.ValidateSettingsLN;
 using System;
@@ -362,7 +363,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Download
         {
             try
             {
-                CLS_BitacoraControl_LN_DAL objDO = new DataLayer.CLS_BitacoraControl_LN_DAL();
+                DataLayer.CLS_BitacoraControl_LN_DAL objDO = new DataLayer.CLS_BitacoraControl_LN_DAL();
                 DataTable dataTable = objDO.GetPreviousVSCURRENTBitacora(NoControl);
                 return dataTable;
             }

@@ -45,7 +45,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
             AssemblyBookStruct.Book.MandatoryParameters = BookOveride.MandatoryParameters;
             AssemblyBookStruct.Book.MandatoryProcess = BookOveride.MandatoryProcess;
 
-            int BookVersion = _Book.VerifyBookStruct(AssemblyBookStruct.Book, AssemblyBookStruct.Template, out BookChanged);
+            int BookVersion = _Book.VerifyBookStruct(AssemblyBookStruct.Book, AssemblyBookStruct.Template, ref BookChanged);
             CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_AppExtAssemblyBookConfig.RegisterBookStruct(AssemblyName, BookVersion, AssemblyBookStruct);
             // Always returns 0; the book version only goes to the registration above.
             return 0;
@@ -697,7 +697,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
         #region Abrir Documento PDF
         public void OpenDocumentFile(int DocumentoId)
         {
-            Process _Process = new Process();
+            System.Diagnostics.Process _Process = new System.Diagnostics.Process();
             try
             {
                 var _Digitalizador = new CLS_Digitalizador_BAL();

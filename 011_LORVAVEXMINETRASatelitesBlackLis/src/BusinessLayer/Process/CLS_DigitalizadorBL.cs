@@ -701,7 +701,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
 
             switch (request.ResquestType)
             {
-                case CLS_ServerZeroClient.eRequestType.STATUS:
+                case CLS_ServerZeroClient.eRequestType.ESTATUS:
                     {
                         Response.OK = true;
                         // Reports the current step, for example "2.0 - Obteniendo lista de
@@ -725,7 +725,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                     }
                     break;
 
-                case CLS_ServerZeroClient.eRequestType.STOP:
+                case CLS_ServerZeroClient.eRequestType.DETENER_PROCESO:
                     {
                         Response.OK = true;
                         Response.Description = "Detenido";

@@ -1410,7 +1410,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                         _response.Description = NumeroPaso + " - " + DescripcionPaso;
                         break;
                     //solicitud para cancelar el proceso
-                    case CLS_ServerZeroClient.eRequestType.Stop:
+                    case CLS_ServerZeroClient.eRequestType.DETENER_PROCESO:
 
                         // This only replies. Nothing in this handler changes the state of the
                         // running download.
@@ -1423,7 +1423,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                         _response.Description = "Descarga y valida Listas Negras";
                         break;
                     //solicitud para conocer el estado del proceso
-                    case CLS_ServerZeroClient.eRequestType.Status:
+                    case CLS_ServerZeroClient.eRequestType.ESTATUS:
                         _response.OK = true;
                         _response.Description = "En ejecución";
                         break;

@@ -3322,18 +3322,18 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
             CLS_ServerZeroClient.Response l = new CLS_ServerZeroClient.Response(request.Id);
             switch (request.ResquestType)
             {
-                case CLS_ServerZeroClient.eRequestType.GetStatus:
+                case CLS_ServerZeroClient.eRequestType.ESTATUS:
                     l.OK = true;
                     // Reports the current step, for example "3 : Comprobar timbres y folios".
                     // Steps without a number show as "$". Data carries only the step number.
                     l.Description = NumeroPaso + " : " + DescripcionPaso;
                     l.Data = NumeroPaso;
                     break;
-                case CLS_ServerZeroClient.eRequestType.Stop:
+                case CLS_ServerZeroClient.eRequestType.DETENER_PROCESO:
                     l.OK = true;
                     l.Description = "Se mandó detener este proceso";
                     break;
-                case CLS_ServerZeroClient.eRequestType.StartNow:
+                case CLS_ServerZeroClient.eRequestType.INICIAR_PROCESO:
                     l.OK = true;
                     l.Description = "Se y empezó la verficación";
                     break;

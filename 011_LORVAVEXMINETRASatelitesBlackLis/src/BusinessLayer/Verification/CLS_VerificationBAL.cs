@@ -356,16 +356,16 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 								string connectionString = Funciones.NewConnectionString(ltConfiguracionLN.IdProject);
 								connectionProject = new SqlConnection(connectionString);
 								connectionProject.Open();
-								BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
-								BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
+								BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, connectionProject);
+								BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, connectionProject);
 								dtNewClients = mvarCLS_VerificationDAL.ValidateListArticle69_V2(strUrl, connectionProject, connectionString);
 								connectionProject.Close();
 							}
 							
 							// The RFC table is also built on the caller's connection in every
 							// case, even when the project database already returned results.
-							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 							
 							// Falls back to the main database when no project is configured or
 							// when the project check returned no rows. An empty result from the
@@ -397,7 +397,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 							var maximumAttempts = 5;
 							// The table name becomes the element name in the XML sent to the
 							// service, so it must be set before GetXml.
-							dtRfcs.TableName = CLS_DownloadDAL.NDownloadRFCIndividual;
+							dtRfcs.TableName = CLS_DownloadDAL.BookNameRFC;
 							var ds = new DataSet { Tables = { dtRfcs } };
 							var stringXML = ds.GetXml();
 							while (isFinished && maximumAttempts > 0)
@@ -425,8 +425,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 							// while the local path writes them in the reverse order.
 							BkCLS_DownloadDAL.CreateTableTMP(dsArticuloA69A, nameTable, Connection);
 							BkCLS_DownloadDAL.BulkIns(dtNewClients, nameTable, dsArticuloA69A, Connection);
-							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 						
 						}
 
@@ -514,7 +514,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
                     dtRfcs = objData.GetSuppliersAndClient(Connection);
                 }
 
-				dtRfcs.TableName = CLS_DownloadDAL.NDownloadRFCIndividual;
+				dtRfcs.TableName = CLS_DownloadDAL.BookNameRFC;
 				intRFC = dtRfcs.Rows.Count;
 
 				var dsArticuloA69A = new DataSet();
@@ -528,16 +528,16 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
                         var stringConecction = Funciones.NewConnectionString(ltConfiguracionLN.IdProject);
                         connectionProject = new SqlConnection(stringConecction);
                         connectionProject.Open();
-                        objDatdaDownload.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
-                        objDatdaDownload.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
+                        objDatdaDownload.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, connectionProject);
+                        objDatdaDownload.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, connectionProject);
 
                         dt = mvarCLS_VerificationDAL.ValidateListArticle69_V2(strUrl, connectionProject, stringConecction);
                         
                         connectionProject.Close();
                     }
                     
-                    objDatdaDownload.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-                    objDatdaDownload.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+                    objDatdaDownload.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+                    objDatdaDownload.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 
                     if (dt == null || dt.Rows.Count == 0)
                     {
@@ -581,8 +581,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						}
 					}
 
-                    objDatdaDownload.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-                    objDatdaDownload.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+                    objDatdaDownload.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+                    objDatdaDownload.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 
                     objDatdaDownload.CreateTableTMP(dsArticuloA69A, nameTable, Connection);
                     objDatdaDownload.BulkIns(dt, nameTable, dsArticuloA69A, Connection);
@@ -683,14 +683,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 								string connectionString = Funciones.NewConnectionString(ltConfiguracionLN.IdProject);
 								connectionProject = new SqlConnection(connectionString);
 								connectionProject.Open();
-								BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
-								BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
+								BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, connectionProject);
+								BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, connectionProject);
 								dtNewClients = mvarCLS_VerificationDAL.ValidateListArticle69B_V2(strUrl, connectionProject, connectionString);
 								connectionProject.Close();
 							}
 							
-							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 							
 							if (dtNewClients == null || dtNewClients.Rows.Count == 0)
 							{
@@ -711,7 +711,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 							var BkCLS_DownloadDAL = new CLS_DownloadDAL();
 							int maximumAttempts = 5;
 							bool isFinished = true;
-							dtRfcs.TableName = CLS_DownloadDAL.NDownloadRFCIndividual;
+							dtRfcs.TableName = CLS_DownloadDAL.BookNameRFC;
 							var ds = new DataSet { Tables = { dtRfcs } };
 							var stringXML = ds.GetXml();
 							while (isFinished && maximumAttempts > 0)
@@ -734,8 +734,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 		
 							BkCLS_DownloadDAL.CreateTableTMP(dsArticuloA69B, nameTable, Connection);
 							BkCLS_DownloadDAL.BulkIns(dtNewClients, nameTable, dsArticuloA69B, Connection);
-							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+							BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+							BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 							
 						}
 						
@@ -803,7 +803,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
                     dtRfcs = objData.GetSuppliersAndClient(Connection);
                 }
 				
-				dtRfcs.TableName = CLS_DownloadDAL.NDownloadRFCIndividual;
+				dtRfcs.TableName = CLS_DownloadDAL.BookNameRFC;
 				var dsArticuloA69B = new DataSet();
 				dsArticuloA69B.ReadXml(strUrl);
 				intRFC = dtRfcs.Rows.Count;
@@ -826,15 +826,15 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
                         var conectionString = Funciones.NewConnectionString(ltConfiguracionLN.IdProject);
                         connectionProject = new SqlConnection(conectionString);
                         connectionProject.Open();
-                        objProcedures.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
-                        objProcedures.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, connectionProject);
+                        objProcedures.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, connectionProject);
+                        objProcedures.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, connectionProject);
 
                         dt = mvarCLS_VerificationDAL.ValidateListArticle69B_V2(strUrl, connectionProject, conectionString);
                         connectionProject.Close();
                     }
 
-                    objProcedures.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-                    objProcedures.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+                    objProcedures.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+                    objProcedures.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 
                     if (dt == null || dt.Rows.Count == 0)
                     {
@@ -874,8 +874,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						
 					}
 
-                    BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
-                    BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.NDownloadRFCIndividual, Connection);
+                    BkCLS_DownloadDAL.CreateTableRFCIndividual(CLS_DownloadDAL.BookNameRFC, Connection);
+                    BkCLS_DownloadDAL.BulkInsIndividual(dtRfcs, CLS_DownloadDAL.BookNameRFC, Connection);
 
                     BkCLS_DownloadDAL.CreateTableTMP(dsArticuloA69B, nameTable, Connection);
                     BkCLS_DownloadDAL.BulkIns(dt, nameTable, dsArticuloA69B, Connection);
@@ -1136,7 +1136,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
                     }
                 }
 
-                dtRfcs.TableName = CLS_DownloadDAL.NDownloadRFCIndividual;
+                dtRfcs.TableName = CLS_DownloadDAL.BookNameRFC;
 
                 ValidacionWebService objWebService = new ValidacionWebService();
                 AuthSoapHd objAuth = new AuthSoapHd();

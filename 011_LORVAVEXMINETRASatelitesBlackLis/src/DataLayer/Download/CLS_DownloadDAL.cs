@@ -397,7 +397,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
 
                 DataTable dt = CLS_Excel.GetCSVFile69NewLocal(DirCSVLN);
 
-                CLS_Book cls_book = new CLS_Book();
+                CoreFoundation.eBook.BusinessLayer.CLS_Book cls_book = new CoreFoundation.eBook.BusinessLayer.CLS_Book();
                 cls_book.ConnectionString = sNewConn;
                 CLS_BookInfo clS_BookInfo = new CLS_BookInfo();
                 // The book must exist on the chosen connection; its Id is stamped on every

@@ -140,7 +140,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.GeneralConfig
                     // IdProject is sent as its decimal text, typed numeric. For example, 42
                     // becomes "42".
                     int IdValue = ConfiguracionLNInfo.IdProject;
-                    lstFieldValues.Add(new CLS_FieldValues("IdProject", IdValue.ToString(), ModEnums.FieldType.numeric));
+                    lstFieldValues.Add(new CLS_FieldValues("IdProject", IdValue.ToString(), ModEnums.FieldType.NUMERIC));
                     lstFieldValues.Add(new CLS_FieldValues("CONF_PROJECTCODE", ConfiguracionLNInfo.Proyecto.ToString(), ModEnums.FieldType.alphanumeric));
 
                     CLS_MAESTRA dr = new CLS_MAESTRA();
@@ -180,7 +180,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.GeneralConfig
                             ModEnums.FieldType.alphanumeric)
                     };
                     int IdValue = ConfiguracionLNInfo.IdProject;
-                    lstFieldValues.Add(new CLS_FieldValues("IdProject", IdValue.ToString(), ModEnums.FieldType.numeric));
+                    lstFieldValues.Add(new CLS_FieldValues("IdProject", IdValue.ToString(), ModEnums.FieldType.NUMERIC));
                     lstFieldValues.Add(new CLS_FieldValues("CONF_PROJECTCODE", ConfiguracionLNInfo.Proyecto.ToString(), ModEnums.FieldType.alphanumeric));
 
                     CLS_MAESTRA dr = new CLS_MAESTRA();

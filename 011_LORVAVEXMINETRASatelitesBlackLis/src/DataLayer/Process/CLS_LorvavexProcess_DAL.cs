@@ -125,8 +125,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Process
                     lstFieldValues.Add(new CLS_FieldValues("NPRO_DESCRIPTION", LorvavexProcess_.DESCRIPTION, ModEnums.FieldType.alphanumeric));
                     // A bool is sent as the text ToString gives it, "True" or "False", tagged
                     // numeric.
-                    lstFieldValues.Add(new CLS_FieldValues("NPRO_ISAUTO", LorvavexProcess_.ISAUTO.ToString(), ModEnums.FieldType.numeric));
-                    lstFieldValues.Add(new CLS_FieldValues("NPRO_SERVER", LorvavexProcess_.SERVER0.ToString(), ModEnums.FieldType.numeric));
+                    lstFieldValues.Add(new CLS_FieldValues("NPRO_ISAUTO", LorvavexProcess_.ISAUTO.ToString(), ModEnums.FieldType.NUMERIC));
+                    lstFieldValues.Add(new CLS_FieldValues("NPRO_SERVER", LorvavexProcess_.SERVER0.ToString(), ModEnums.FieldType.NUMERIC));
 
                     if (!string.IsNullOrEmpty(_HeaderTableName))
                     {
@@ -156,8 +156,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Process
                     lstFieldValues.Add(new CLS_FieldValues("NPRO_MODULE", LorvavexProcess_.MODULE, ModEnums.FieldType.alphanumeric));
                     lstFieldValues.Add(new CLS_FieldValues("NPRO_NAME", LorvavexProcess_.NAME, ModEnums.FieldType.alphanumeric));
                     lstFieldValues.Add(new CLS_FieldValues("NPRO_DESCRIPTION", LorvavexProcess_.DESCRIPTION, ModEnums.FieldType.alphanumeric));
-                    lstFieldValues.Add(new CLS_FieldValues("NPRO_ISAUTO", LorvavexProcess_.ISAUTO.ToString(), ModEnums.FieldType.numeric));
-                    lstFieldValues.Add(new CLS_FieldValues("NPRO_SERVER", LorvavexProcess_.SERVER0.ToString(), ModEnums.FieldType.numeric));
+                    lstFieldValues.Add(new CLS_FieldValues("NPRO_ISAUTO", LorvavexProcess_.ISAUTO.ToString(), ModEnums.FieldType.NUMERIC));
+                    lstFieldValues.Add(new CLS_FieldValues("NPRO_SERVER", LorvavexProcess_.SERVER0.ToString(), ModEnums.FieldType.NUMERIC));
 
                     if (!string.IsNullOrEmpty(_HeaderTableName))
                     {

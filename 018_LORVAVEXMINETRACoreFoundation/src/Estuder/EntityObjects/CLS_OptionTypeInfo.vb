@@ -24,6 +24,10 @@ Public Class CLS_OptionTypeInfo
         Integrador
         Procedimiento
         ListaDeTareas
+        ''' <summary>An option of the programs' menus.</summary>
+        MenuOption
+        ''' <summary>An element of the internal books.</summary>
+        EElement
     End Enum
 
 

@@ -71,6 +71,8 @@ Namespace eBook.EntityObjects
         Public Enum eStatus
             Active
             Inactive
+            ''' <summary>A closed book, as the satellites create theirs: an inactive one.</summary>
+            Closed = Inactive
         End Enum
 
         Public Property Id As Integer

@@ -36,6 +36,8 @@ Public Class CLS_ReportInfo
         ReportesDeUsuario
         ReportesDeLosModulos
         ReportesInternos
+        ''' <summary>A report of the records an SQL statement selects.</summary>
+        Records
     End Enum
 
     Public Property Id As Integer

@@ -22,6 +22,7 @@ Namespace eBook.EntityObjects.InternalBooks
             Guardata
             CicloDeFirmas
             Minetra = 13
+            RelacionB
         End Enum
 
         ''' <summary>
@@ -39,6 +40,7 @@ Namespace eBook.EntityObjects.InternalBooks
             Subconjunto
             Reportes
             SubconjuntoGridDetalle
+            Pagos
         End Enum
 
         ''' <summary>
@@ -49,6 +51,10 @@ Namespace eBook.EntityObjects.InternalBooks
             Exe
             StoredProcedure
             ElementoDeMinetra
+            ''' <summary>A message to another program.</summary>
+            Messaging
+            ''' <summary>An outside program, as the satellites name it.</summary>
+            ExternalProgramExe = Exe
         End Enum
 
 #Region "Campos - Constantes"

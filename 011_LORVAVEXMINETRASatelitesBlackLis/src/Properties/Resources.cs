@@ -1,0 +1,17 @@
+using System.Resources;
+
+namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.Properties
+{
+    /// <summary>
+    /// The library's resources (Resources.resx): the Crystal templates of the RFC verification
+    /// reports, which the first commit does not hold (blank placeholders).
+    /// </summary>
+    internal static class Resources
+    {
+        private static readonly ResourceManager Manager = new ResourceManager(typeof(Resources).FullName, typeof(Resources).Assembly);
+
+        internal static byte[] MEO005verificaciondeRFC { get { return (byte[])Manager.GetObject(nameof(MEO005verificaciondeRFC)); } }
+
+        internal static byte[] MEO005verificaciondeRFC69B { get { return (byte[])Manager.GetObject(nameof(MEO005verificaciondeRFC69B)); } }
+    }
+}
