@@ -625,7 +625,7 @@ public sealed class BlackListSummaryForm : eBookGeneralRibbonForm
         this.SmallImageCollection.ImageStream = ((DevExpress.Utils.ImageCollectionStreamer)(resources.GetObject(LocalizedText.GetString(966360550))));
         this.SmallImageCollection.Images.SetKeyName(0, LocalizedText.GetString(966354863));
         this.SmallImageCollection.Images.SetKeyName(1, LocalizedText.GetString(966354821));
-        this.SmallImageCollection.InsertImage(ImageResources.ExportImage(), LocalizedText.GetString(966354840), typeof(ImageResources), 2);
+        this.SmallImageCollection.InsertImage(ImageResources.GetBitmapOne(), LocalizedText.GetString(966354840), typeof(ImageResources), 2);
         this.SmallImageCollection.Images.SetKeyName(2, LocalizedText.GetString(966354840));
         // 
         // BlackListSummaryForm

@@ -232,6 +232,12 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
         return invoicesModule;
     }
 
+    /// <summary>The RFC list of an individual check, as the user gives it.</summary>
+    public void SetRfcs(string value)
+    {
+        rfcTextBox.Text = value;
+    }
+
     public void SetInvoicesModule(CLS_Enums_Info.InvoicesModule value)
     {
         invoicesModule = value;
@@ -357,8 +363,8 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
                 // RepositoryItemCheckEdit. Any other editor type throws InvalidCastException,
                 // which the callback's catch shows.
                 RepositoryItemCheckEdit checkEdit = (RepositoryItemCheckEdit)generalGridControl.RepositoryItems.Add(LocalizedText.a(966341589));
-                checkEdit.ImageOptions.ImageChecked = ImageResources.b();
-                checkEdit.ImageOptions.ImageUnchecked = ImageResources.e();
+                checkEdit.ImageOptions.ImageChecked = ImageResources.GetBitmapTwo();
+                checkEdit.ImageOptions.ImageUnchecked = ImageResources.GetBitmapThree();
                 checkEdit.CheckStyle = CheckStyles.UserDefined;
                 GridColumn checkColumn = generalGridView.Columns[LocalizedText.a(966341572)];
                 checkColumn.ColumnEdit = checkEdit;
@@ -374,8 +380,8 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
             if (column.FieldName == LocalizedText.a(966341572))
             {
                 RepositoryItemCheckEdit checkEdit = (RepositoryItemCheckEdit)individualGridControl.RepositoryItems.Add(LocalizedText.a(966341589));
-                checkEdit.ImageOptions.ImageChecked = ImageResources.b();
-                checkEdit.ImageOptions.ImageUnchecked = ImageResources.e();
+                checkEdit.ImageOptions.ImageChecked = ImageResources.GetBitmapTwo();
+                checkEdit.ImageOptions.ImageUnchecked = ImageResources.GetBitmapThree();
                 checkEdit.CheckStyle = CheckStyles.UserDefined;
                 GridColumn checkColumn = individualGridView.Columns[LocalizedText.a(966341572)];
                 checkColumn.ColumnEdit = checkEdit;
@@ -1252,7 +1258,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
         this.largeImageCollection.ImageStream = ((ImageCollectionStreamer)(resources.GetObject(LocalizedText.a(966360550))));
         this.largeImageCollection.Images.SetKeyName(0, LocalizedText.a(966354051));
         this.largeImageCollection.Images.SetKeyName(1, LocalizedText.a(966341762));
-        this.largeImageCollection.InsertImage(ImageResources.f(), LocalizedText.a(966341781), typeof(ImageResources), 2);
+        this.largeImageCollection.InsertImage(ImageResources.GetBitmapSix(), LocalizedText.a(966341781), typeof(ImageResources), 2);
         this.largeImageCollection.Images.SetKeyName(2, LocalizedText.a(966341781));
         this.largeImageCollection.Images.SetKeyName(3, LocalizedText.a(966341739));
         this.largeImageCollection.Images.SetKeyName(4, LocalizedText.a(966341750));
@@ -1416,9 +1422,9 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
         // 
         this.generalImageCheckEdit.AutoHeight = false;
         this.generalImageCheckEdit.CheckStyle = CheckStyles.UserDefined;
-        this.generalImageCheckEdit.ImageOptions.ImageChecked = ImageResources.g();
-        this.generalImageCheckEdit.ImageOptions.ImageGrayed = ImageResources.e();
-        this.generalImageCheckEdit.ImageOptions.ImageUnchecked = ImageResources.e();
+        this.generalImageCheckEdit.ImageOptions.ImageChecked = ImageResources.GetBitmapFour();
+        this.generalImageCheckEdit.ImageOptions.ImageGrayed = ImageResources.GetBitmapThree();
+        this.generalImageCheckEdit.ImageOptions.ImageUnchecked = ImageResources.GetBitmapThree();
         this.generalImageCheckEdit.Name = LocalizedText.a(966343052);
         // 
         // generalCheckEdit
@@ -1734,9 +1740,9 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
         // 
         this.individualImageCheckEdit.AutoHeight = false;
         this.individualImageCheckEdit.CheckStyle = CheckStyles.UserDefined;
-        this.individualImageCheckEdit.ImageOptions.ImageChecked = ImageResources.g();
-        this.individualImageCheckEdit.ImageOptions.ImageGrayed = ImageResources.e();
-        this.individualImageCheckEdit.ImageOptions.ImageUnchecked = ImageResources.e();
+        this.individualImageCheckEdit.ImageOptions.ImageChecked = ImageResources.GetBitmapFour();
+        this.individualImageCheckEdit.ImageOptions.ImageGrayed = ImageResources.GetBitmapThree();
+        this.individualImageCheckEdit.ImageOptions.ImageUnchecked = ImageResources.GetBitmapThree();
         this.individualImageCheckEdit.Name = LocalizedText.a(966344606);
         // 
         // individualCheckEdit

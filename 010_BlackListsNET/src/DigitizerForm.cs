@@ -151,10 +151,10 @@ public sealed class DigitizerForm : eBookGeneralRibbonForm
     private void uploadBarButtonItem_ItemClick(object sender, ItemClickEventArgs e) {
         EBookUploadForm uploadForm = new EBookUploadForm();
         // Both IDs keep their default of 0 until the process has reported them.
-        uploadForm.DocId(docId);
-        uploadForm.BookId(bookId);
-        uploadForm.ArticleType(GetArticleType());
-        uploadForm.Rfc(GetRfc());
+        uploadForm.DocId = docId;
+        uploadForm.BookId = bookId;
+        uploadForm.ArticleType = GetArticleType();
+        uploadForm.Rfc = GetRfc();
         uploadForm.ShowDialog();
         // Runs the process again after the dialog closes, so the list includes the upload.
         digitizer.Start();

@@ -467,8 +467,8 @@ public sealed class MainForm2 : eBookGeneralRibbonForm
 		this.downloadBarButtonItem.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.downloadBarButtonItem_ItemClick);
 		this.exportBarSubItem.Caption = LocalizedText.a(966354883);
 		this.exportBarSubItem.Id = 13;
-		this.exportBarSubItem.ImageOptions.Image = ImageResources.hb();
-		this.exportBarSubItem.ImageOptions.LargeImage = ImageResources.hb();
+		this.exportBarSubItem.ImageOptions.Image = ImageResources.GetBitmapFive();
+		this.exportBarSubItem.ImageOptions.LargeImage = ImageResources.GetBitmapFive();
 		this.exportBarSubItem.LinksPersistInfo.AddRange(new DevExpress.XtraBars.LinkPersistInfo[]
 		{
 			new DevExpress.XtraBars.LinkPersistInfo(this.exportResultsBarButtonItem),

@@ -57,7 +57,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                         this.projectId = Convert.ToInt32(this.m_ParameterList[0].ToString());
                     }
                     this.CargarProyecto(this.projectId);
-                    BlackListDownloadForm lItem = new BlackListDownloadForm();
+                    MainForm2 lItem = new MainForm2();
                     this.ExecuteForm(lItem);
                     break;
                 }
@@ -92,7 +92,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                 }
             case "Menu\\BlackListsNET\\Configuration":
                 {
-                    SettingsForm2 lItem = new SettingsForm2();
+                    SettingsForm lItem = new SettingsForm();
                     this.ExecuteForm(lItem);
                     break;
                 }
@@ -116,7 +116,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                 }
             case "Menu\\BlackListsNET\\UserVerification":
                 {
-                    MainForm3 lItem = new MainForm3();
+                    BlackListVerificationForm lItem = new BlackListVerificationForm();
                     if (this.m_ParameterList != null && this.m_ParameterList.Count > 0)
                     {
                         // The first parameter is passed to the form unchanged as its RFC list.
@@ -801,7 +801,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_SIST = LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString;
             LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS = LORVAVEX.EVRERA.GLOBAL.CONFIG.PassConnectionString;
             LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_BOOK = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
-            LORVAVEX.EVRERA.GLOBAL.CONFIG.CLAVE_SISTEMA = ImageResources.hd();
+            LORVAVEX.EVRERA.GLOBAL.CONFIG.CLAVE_SISTEMA = ImageResources.GetText();
             // Only the system connection string is tested. If it fails, the process exits with
             // code 0 instead of returning to the menu.
             if (!LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))

@@ -31,7 +31,7 @@ internal static class Program
                 LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_SIST = LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString;
                 LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS = LORVAVEX.EVRERA.GLOBAL.CONFIG.PassConnectionString;
                 LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_BOOK = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
-                LORVAVEX.EVRERA.GLOBAL.CONFIG.CLAVE_SISTEMA = ImageResources.hd();
+                LORVAVEX.EVRERA.GLOBAL.CONFIG.CLAVE_SISTEMA = ImageResources.GetText();
             }
 
             if (LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))

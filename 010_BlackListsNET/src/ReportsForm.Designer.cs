@@ -141,7 +141,7 @@ partial class ReportsForm
         this.ribbonImageCollection.ImageStream = ((DevExpress.Utils.ImageCollectionStreamer)(resources.GetObject("ribbonImageCollection.ImageStream")));
         this.ribbonImageCollection.Images.SetKeyName(0, "refresh-32.ico");
         this.ribbonImageCollection.Images.SetKeyName(1, "device_mail_32x32.png");
-        this.ribbonImageCollection.InsertImage(global::ImageResources.excel_32, "excel-32", typeof(global::ImageResources), 2);
+        this.ribbonImageCollection.InsertImage(global::ImageResources.GetBitmapSeven(), "excel-32", typeof(global::ImageResources), 2);
         this.ribbonImageCollection.Images.SetKeyName(2, "excel-32");
         // 
         // ReportsForm

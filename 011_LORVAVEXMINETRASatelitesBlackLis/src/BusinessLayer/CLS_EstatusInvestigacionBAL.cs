@@ -15,6 +15,11 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
     {
         private readonly CLS_EstatusInvestigacionDAL DAL = new CLS_EstatusInvestigacionDAL { ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG?.SystemConnectionString };
 
+        public DataTable ListaEstatusInvestigacion()
+        {
+            return DAL.ListaEstatusInvestigacion();
+        }
+
         public bool InstallDefaultValues()
         {
             return DAL.InstallDefaultValues();

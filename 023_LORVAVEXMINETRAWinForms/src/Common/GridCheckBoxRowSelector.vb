@@ -12,6 +12,11 @@ Namespace Common
             MyBase.New(View)
         End Sub
 
+        ''' <summary>A selector over a view of its own, until the form binds one to its grid.</summary>
+        Public Sub New()
+            MyBase.New(New GridView())
+        End Sub
+
     End Class
 
 End Namespace

@@ -13,6 +13,11 @@ Namespace eBOOK
 
         Public Property BookId As Integer
 
+        ''' <summary>Shows only the document DocumentNumber of the book.</summary>
+        Public Property OnlyOneDocument As Boolean
+
+        Public Property DocumentNumber As Integer
+
         Public Sub New()
             DocumentsGrid = New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .Name = "DocumentsGrid"}
             ClientSize = New Size(800, 500)
@@ -26,6 +31,11 @@ Namespace eBOOK
             Text = bookName
             Dim connection As String = LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString
             Dim tableName As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = connection}.GetHeaderTableName(bookName)
+            If OnlyOneDocument Then
+                DocumentsGrid.DataSource = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM [{0}] WHERE [{1}] = @Num_Doc", tableName, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.DocumentNumberField),
+                                                                                              New Hashtable From {{"@Num_Doc", DocumentNumber}}, connection, 0)
+                Exit Sub
+            End If
             DocumentsGrid.DataSource = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteDatatable(String.Format("SELECT * FROM [{0}]", tableName), connection)
         End Sub
 

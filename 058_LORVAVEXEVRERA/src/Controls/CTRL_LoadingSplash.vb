@@ -188,6 +188,8 @@ Public Class CTRL_LoadingSplash
         LoadingImage
         ProgressBar
         MarqueeProgressBar
+        ''' <summary>The loading image on a panel, as the satellites name it.</summary>
+        Panel = LoadingImage
     End Enum
 #End Region
 

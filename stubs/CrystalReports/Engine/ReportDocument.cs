@@ -39,6 +39,14 @@ namespace CrystalDecisions.CrystalReports.Engine
             field.CurrentValue = val;
         }
 
+        /// <summary>The data the report is drawn from (kept; the stand-in draws nothing).</summary>
+        public void SetDataSource(System.Data.DataSet dataSet)
+        {
+            dataSource = dataSet;
+        }
+
+        private System.Data.DataSet dataSource;
+
         /// <summary>
         /// The stand-in renders nothing: it writes an empty file where the export would go, so that
         /// the caller's job runs on.

@@ -14,7 +14,7 @@ namespace DevExpress.XtraBars
         public Image LargeImage { get { return largeImage; } set { largeImage = value; Changed?.Invoke(); } }
         public int ImageIndex { get { return imageIndex; } set { imageIndex = value; Changed?.Invoke(); } }
         public int LargeImageIndex { get { return largeImageIndex; } set { largeImageIndex = value; Changed?.Invoke(); } }
-        public bool AllowGlyphSkinning { get; set; }
+        public DevExpress.Utils.DefaultBoolean AllowGlyphSkinning { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public DevExpress.Utils.Svg.SvgImage SvgImage { get; set; }
 
         public string ImageUri { get; set; }

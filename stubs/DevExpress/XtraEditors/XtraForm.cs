@@ -6,5 +6,6 @@ namespace DevExpress.XtraEditors
     /// <summary>A WinForms Form.</summary>
     public class XtraForm : Form
     {
+        public DevExpress.Utils.AppearanceObject Appearance { get; } = new DevExpress.Utils.AppearanceObject();
     }
 }

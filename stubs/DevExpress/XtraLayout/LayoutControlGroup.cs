@@ -27,7 +27,7 @@ namespace DevExpress.XtraLayout
         public LayoutGroupItemCollection Items { get { return items; } }
 
         public bool GroupBordersVisible { get; set; } = true;
-        public bool EnableIndentsWithoutBorders { get; set; } = true;
+        public DevExpress.Utils.DefaultBoolean EnableIndentsWithoutBorders { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public bool ExpandButtonVisible { get; set; }
         public bool Enabled { get; set; } = true;
 

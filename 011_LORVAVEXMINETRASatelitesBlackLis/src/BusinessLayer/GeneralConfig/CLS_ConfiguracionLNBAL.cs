@@ -14,6 +14,16 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.GeneralCon
 
         public string ConnectionString { get { return DAL.ConnectionString; } set { DAL.ConnectionString = value; } }
 
+        public bool ValidateBook()
+        {
+            return DAL.ValidateBook();
+        }
+
+        public int Save(CLS_ConfiguracionLNInfo Info)
+        {
+            return Info.Id > 0 ? DAL.Update(Info) : DAL.Insert(Info);
+        }
+
         public CLS_ConfiguracionLNInfo GetGeneralConfigInfo()
         {
             return DAL.GetGeneralConfigInfo();

@@ -28,6 +28,8 @@ Public Class CLS_OptionTypeInfo
         MenuOption
         ''' <summary>An element of the internal books.</summary>
         EElement
+        ''' <summary>A process of the programs.</summary>
+        Process
     End Enum
 
 

@@ -9,14 +9,16 @@ Namespace Common.Classes
         Inherits LORVAVEX.EVRERA.BusinessLayer.CLS_Excel
 
         ''' <summary>
-        ''' Writes the rows the grid shows to an Excel file the user names, and opens it.
+        ''' Writes the rows the grid shows to an Excel file the user names, and opens it; returns the
+        ''' file's name, or an empty string when the user cancels.
         ''' </summary>
-        Public Shared Sub ExportAndOpenExcelFile(ByVal Grid As DevExpress.XtraGrid.GridControl)
+        Public Shared Function ExportAndOpenExcelFile(ByVal Grid As DevExpress.XtraGrid.GridControl) As String
             Dim fileName As String = AskForExcelFileNameToSave()
-            If String.IsNullOrEmpty(fileName) Then Exit Sub
+            If String.IsNullOrEmpty(fileName) Then Return fileName
             CType(Grid.MainView, DevExpress.XtraGrid.Views.Grid.GridView).ExportToXlsx(fileName)
             OpenExcelFile(fileName)
-        End Sub
+            Return fileName
+        End Function
 
         ''' <summary>
         ''' The .xlsx file the user names, or an empty string when the user cancels.

@@ -59,6 +59,7 @@ namespace DevExpress.XtraBars.Ribbon
         public RibbonStatusBar StatusBar { get; set; }
         public int MergeOrder { get; set; }
         public Image ApplicationIcon { get; set; }
+        public string ApplicationCaption { get; set; }
 
         public event ItemClickEventHandler ItemClick;
         public event EventHandler SelectedPageChanged;

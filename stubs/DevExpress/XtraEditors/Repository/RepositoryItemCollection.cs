@@ -9,5 +9,16 @@ namespace DevExpress.XtraEditors.Repository
         {
             foreach (var i in items) Add(i);
         }
+
+        /// <summary>Adds a new item of the editor the name gives ("CheckEdit" makes a RepositoryItemCheckEdit).</summary>
+        public RepositoryItem Add(string editorName)
+        {
+            System.Type type = typeof(RepositoryItem).Assembly.GetType(typeof(RepositoryItem).Namespace + ".RepositoryItem" + editorName);
+            if (type == null || !typeof(RepositoryItem).IsAssignableFrom(type))
+                throw new System.ArgumentException("Unknown editor: " + editorName, nameof(editorName));
+            RepositoryItem item = (RepositoryItem)System.Activator.CreateInstance(type);
+            Add(item);
+            return item;
+        }
     }
 }

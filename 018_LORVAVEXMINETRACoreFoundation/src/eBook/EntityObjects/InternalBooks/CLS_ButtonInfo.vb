@@ -55,6 +55,7 @@ Namespace eBook.EntityObjects.InternalBooks
             Messaging
             ''' <summary>An outside program, as the satellites name it.</summary>
             ExternalProgramExe = Exe
+            Program = Exe
         End Enum
 
 #Region "Campos - Constantes"

@@ -15,6 +15,12 @@ Namespace eBook.BusinessLayer.InternalBooks
             Return _DAL.GetEntityObject(Clave)
         End Function
 
+        ''' <summary>The Id of the configuration with this key (0 when there is none).</summary>
+        Public Function GetId(ByVal Clave As String) As Integer
+            Dim Info As CLS_IntegradorConfigInfo = _DAL.GetEntityObject(Clave)
+            Return If(Info Is Nothing, 0, Info.Id)
+        End Function
+
         ''' <summary>Id 0 inserts the configuration, any other Id updates it; returns its Id.</summary>
         Public Function Save(ByVal Info As CLS_IntegradorConfigInfo) As Integer
             If Info Is Nothing Then Throw New Exception("El objeto por guardar no debe ser <Null>")

@@ -174,8 +174,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         public string NewItemRowText { get; set; }
         public Rectangle CustomizationFormBounds { get; set; }
 
-        /// <summary>Rows are not grouped in the stand-in, so there are no groups to expand or count.</summary>
-        public int GroupCount { get { return 0; } }
+        /// <summary>Rows are not grouped in the stand-in, so there are no groups to expand or count; a count set by a designer is not kept.</summary>
+        public int GroupCount { get { return 0; } set { } }
         public void ExpandAllGroups() { }
         public void CollapseAllGroups() { }
 
