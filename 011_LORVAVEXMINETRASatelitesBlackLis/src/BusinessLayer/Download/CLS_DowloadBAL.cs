@@ -617,8 +617,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Download
                 cll_temp_field.IsEmail = dataRow_Section[9] == "Y";
                 // The width is the length clamped to the range 112 to 500. A length of 36 gives
                 // 112, 300 gives 300, and 10000 gives 500.
-                cll_temp_field.Width = Convert.ToInt32(dataRow_Section[3]) > 112
-                    ? Convert.ToInt32(dataRow_Section[3]) > 500 ? 500 : Convert.ToInt32(dataRow_Section[3])
+                cll_temp_field.Width = cll_temp_field.Length > 112
+                    ? cll_temp_field.Length > 500 ? 500 : cll_temp_field.Length
                     : 112;
                 cll_temp_field.Read_Only = dataRow_Section[8] == "Y";
                 // The default value is copied as it stands, so descriptors built with "NOTHING"
@@ -718,8 +718,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Download
 
                 cll_temp_field.MultiLine = dataRow_Section[7] == "Y";
                 cll_temp_field.IsEmail = dataRow_Section[9] == "Y";
-                cll_temp_field.Width = Convert.ToInt32(dataRow_Section[3]) > 112
-                    ? Convert.ToInt32(dataRow_Section[3]) > 500 ? 500 : Convert.ToInt32(dataRow_Section[3])
+                cll_temp_field.Width = cll_temp_field.Length > 112
+                    ? cll_temp_field.Length > 500 ? 500 : cll_temp_field.Length
                     : 112;
                 cll_temp_field.Read_Only = dataRow_Section[8] == "Y";
                 cll_temp_field.DefaultValue = dataRow_Section[10];
@@ -929,8 +929,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Download
 
                 cll_temp_field.MultiLine = dataRow_Section[7] == "Y";
                 cll_temp_field.IsEmail = dataRow_Section[9] == "Y";
-                cll_temp_field.Width = Convert.ToInt32(dataRow_Section[3]) > 112
-                    ? Convert.ToInt32(dataRow_Section[3]) > 500 ? 500 : Convert.ToInt32(dataRow_Section[3])
+                cll_temp_field.Width = cll_temp_field.Length > 112
+                    ? cll_temp_field.Length > 500 ? 500 : cll_temp_field.Length
                     : 112;
                 cll_temp_field.Read_Only = dataRow_Section[8] == "Y";
                 cll_temp_field.DefaultValue = dataRow_Section[10];
@@ -1031,8 +1031,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Download
 
                 cll_temp_field.MultiLine = dataRow_Section[7] == "Y";
                 cll_temp_field.IsEmail = dataRow_Section[9] == "Y";
-                cll_temp_field.Width = Convert.ToInt32(dataRow_Section[3]) > 112
-                    ? Convert.ToInt32(dataRow_Section[3]) > 500 ? 500 : Convert.ToInt32(dataRow_Section[3])
+                cll_temp_field.Width = cll_temp_field.Length > 112
+                    ? cll_temp_field.Length > 500 ? 500 : cll_temp_field.Length
                     : 112;
                 cll_temp_field.Read_Only = dataRow_Section[8] == "Y";
                 cll_temp_field.DefaultValue = dataRow_Section[10];
