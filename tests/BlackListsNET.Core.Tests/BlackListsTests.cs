@@ -1,0 +1,138 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
+using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process;
+using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects;
+using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Process;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace BlackListsNET.Core.Tests
+{
+    /// <summary>
+    /// The SQL Server stand-in with the project's databases, and the program's configuration pointing
+    /// at it, as BlackListsNET.exe loads them before a menu option runs (the sign-in and the licence
+    /// are behind the caller: the tests begin after them).
+    /// </summary>
+    public sealed class ProgramDatabase : IDisposable
+    {
+        public SqlServerStandIn Server { get; } = new SqlServerStandIn();
+
+        public ProgramDatabase()
+        {
+            var config = new LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("LORVAVEX.INI", System.IO.Path.GetTempPath());
+            config.SystemConnectionString = Server.ConnectionString("System");
+            config.PassConnectionString = Server.ConnectionString("Pass");
+            config.EstuderConnectionString = Server.ConnectionString("Estuder");
+            config.CONN_STRING_SIST = config.EstuderConnectionString;
+            config.CONN_STRING_PASS = config.PassConnectionString;
+            config.CONN_STRING_BOOK = config.SystemConnectionString;
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = config;
+            LORVAVEX.EVRERA.GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin");
+        }
+
+        public void Execute(string sql)
+        {
+            SqlHelper.ExecuteNonQuery(sql, Server.ConnectionString("System"));
+        }
+
+        public void Dispose()
+        {
+            Server.Dispose();
+        }
+    }
+
+    public class BlackListsTests : IClassFixture<ProgramDatabase>
+    {
+        private readonly ProgramDatabase db;
+
+        public BlackListsTests(ProgramDatabase db)
+        {
+            this.db = db;
+        }
+
+        /// <summary>Runs the option and hands each form it opens to the check, then closes it.</summary>
+        private static List<Form> RunOption(string key, Action<Form> check, params string[] parameters)
+        {
+            var seen = new List<Form>();
+            var timer = new Timer { Interval = 300 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
+                {
+                    if (seen.Contains(form) || !form.Visible) continue;
+                    seen.Add(form);
+                    check(form);
+                    form.Close();
+                }
+            };
+            timer.Start();
+            try
+            {
+                var runner = new MenuOptionRunner(key);
+                runner.ParameterList.AddRange(parameters);
+                runner.PerformOption();
+            }
+            finally
+            {
+                timer.Stop();
+                timer.Dispose();
+            }
+            return seen;
+        }
+
+        [Fact]
+        public void MenuKey_OpensTheListSettingsWithTheSavedFolders()
+        {
+            db.Execute("CREATE TABLE [ConfiguracionLN] ([Id] INT IDENTITY(1,1) PRIMARY KEY, [CONF_DIRDESCARGAXML] NVARCHAR(400), [CONF_DIRDESCARGACSV] NVARCHAR(400), [IdProject] INT, [CONF_PROJECTCODE] NVARCHAR(50))");
+            db.Execute("INSERT INTO [ConfiguracionLN] ([CONF_DIRDESCARGAXML], [CONF_DIRDESCARGACSV], [IdProject], [CONF_PROJECTCODE]) VALUES ('/listas/xml/', '/listas/csv/', 0, '1')");
+            string csv = null, xml = null;
+
+            List<Form> opened = RunOption("Menu\\BlackListsNET\\mAdmonClnts", form =>
+            {
+                var settings = (ConfigurationForm)form;
+                csv = settings.csvFolderTextBox.Text;
+                xml = settings.xmlFolderTextBox.Text;
+            });
+
+            Assert.Single(opened);
+            Assert.Equal("/listas/csv/", csv);
+            Assert.Equal("/listas/xml/", xml);
+        }
+
+        [Fact]
+        public void Verification_WithoutTheExecutionType_IsRefused()
+        {
+            var error = Assert.Throws<Exception>(() => RunOption("Menu\\BlackListsNET\\Verification", form => { }));
+            Assert.Equal("Es necesario ingresar un valor del tipo de ejecución.", error.Message);
+        }
+
+        [Fact]
+        public void Digitizer_MatchesTheRfcToTheCompanysSupplierOrClient()
+        {
+            db.Execute("INSERT INTO [CONF_BLOQ] ([Name], [HeaderTableName], [Status]) VALUES ('eSupplier', 'eSupplier', 0)");
+            db.Execute("INSERT INTO [CONF_BLOQ] ([Name], [HeaderTableName], [Status]) VALUES ('eClient', 'eClient', 0)");
+            new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_SupplierDAL().InsertRecord(new CLS_SupplierInfo { Clave = "P1", RFC = "AAA010101AAA", RazonSocial = "Proveedor Uno" });
+            int supplierId = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_SupplierDAL().InsertRecord(new CLS_SupplierInfo { Clave = "P2", RFC = "BBB010101BBB", RazonSocial = "Proveedor Dos" });
+            int supplierBook = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().GetId("eSupplier");
+            var process = new CLS_LorvavexProcess_Info { Id = 1, NAME = "Digitalizador", SERVER0 = false, FORM = true };
+
+            var digitizer = new CLS_DigitalizadorBL(process) { RFC = "BBB010101BBB", Origen = CLS_Enums_Info.OriginType.Proveedores };
+            bool found = true;
+            List<object> supplier = digitizer.GetClientOrSupplierData(ref found);
+
+            var unknown = new CLS_DigitalizadorBL(process) { RFC = "ZZZ010101ZZZ", Origen = CLS_Enums_Info.OriginType.Clientes };
+            bool foundUnknown = true;
+            List<object> none = unknown.GetClientOrSupplierData(ref foundUnknown);
+
+            Assert.True(found);
+            Assert.Equal(new object[] { supplierBook, supplierId }, supplier.ToArray());
+            Assert.True(foundUnknown);
+            Assert.Equal(new object[] { 0, 0 }, none.ToArray());
+        }
+    }
+}
