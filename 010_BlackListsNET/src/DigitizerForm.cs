@@ -9,7 +9,7 @@ using DevExpress.XtraGrid.Views.Grid;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Digitalizador;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.CLS_Enums_Info;
+using static LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.CLS_Enums_Info;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Process;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones;
 using LORVAVEX.EVRERA.BackgroundTask;
@@ -151,10 +151,10 @@ public sealed class DigitizerForm : eBookGeneralRibbonForm
     private void uploadBarButtonItem_ItemClick(object sender, ItemClickEventArgs e) {
         EBookUploadForm uploadForm = new EBookUploadForm();
         // Both IDs keep their default of 0 until the process has reported them.
-        uploadForm.DocId(docId);
-        uploadForm.BookId(bookId);
-        uploadForm.ArticleType(GetArticleType());
-        uploadForm.Rfc(GetRfc());
+        uploadForm.DocId = docId;
+        uploadForm.BookId = bookId;
+        uploadForm.ArticleType = GetArticleType();
+        uploadForm.Rfc = GetRfc();
         uploadForm.ShowDialog();
         // Runs the process again after the dialog closes, so the list includes the upload.
         digitizer.Start();

@@ -24,6 +24,7 @@ Namespace eBook.EntityObjects.InternalBooks
             Minetra = 13
             CLS_iBookManager
             frmDashboard
+            RelacionB
         End Enum
 
         ''' <summary>
@@ -43,6 +44,7 @@ Namespace eBook.EntityObjects.InternalBooks
             SubconjuntoGridDetalle
             CmdProcedimientos
             btnDashBoardsSAT
+            Pagos
         End Enum
 
         ''' <summary>
@@ -53,6 +55,11 @@ Namespace eBook.EntityObjects.InternalBooks
             Exe
             StoredProcedure
             ElementoDeMinetra
+            ''' <summary>A message to another program.</summary>
+            Messaging
+            ''' <summary>An outside program, as the satellites name it.</summary>
+            ExternalProgramExe = Exe
+            Program = Exe
         End Enum
 
 #Region "Campos - Constantes"

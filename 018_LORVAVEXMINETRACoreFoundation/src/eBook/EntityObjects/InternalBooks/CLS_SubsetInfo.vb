@@ -1,11 +1,15 @@
 Namespace eBook.EntityObjects.InternalBooks
+
     ''' <summary>
-    ''' A subset: a read-only or editable view over a source (a book, a log book or a report),
-    ''' kept under a unique code, with the buttons and filter it shows.
+    ''' A subset: a list screen over a source (a report, a view or a log book), kept under a unique
+    ''' code, with its buttons, filter and the processes it can start on the selected rows.
     ''' </summary>
+    <Serializable()>
     Public Class CLS_SubsetInfo
+
         ''' <summary>What the subset reads its rows from (SourceId is that source's Id).</summary>
         Public Enum eSubSetSourceType
+            FomratoCrystalReports = 0
             Reporte = 1
             Bitacora = 2
         End Enum
@@ -16,10 +20,15 @@ Namespace eBook.EntityObjects.InternalBooks
         End Enum
 
         Public Property Id As Integer
-        Public Property Code As String
-        Public Property Title As String
-        Public Property SourceType As eSubSetSourceType
+        Public Property Code As String = String.Empty
+        Public Property Title As String = String.Empty
         Public Property SourceId As Integer
+        Public Property SourceType As eSubSetSourceType
+        Public Property SourceDetail As Boolean
+        Public Property SourceIdDetail As Integer
+        Public Property SourceTypeDetail As eSubSetSourceType
+        Public Property RelationShipFieldEnc As String = String.Empty
+        Public Property RelationShipFieldDet As String = String.Empty
         Public Property AllowNew As Boolean
         Public Property AllowEdit As Boolean
         Public Property AllowDelete As Boolean
@@ -31,10 +40,18 @@ Namespace eBook.EntityObjects.InternalBooks
         Public Property DisplayEmailButton As Boolean
         Public Property GenerateFile As eSubSetGenerateFile
         Public Property FilterId As Integer
-        Public Property Processes As List(Of CLS_SubsetProcessInfo)
+        Public Property Processes As New List(Of CLS_SubsetProcessInfo)
+
     End Class
 
-    ''' <summary>A process run from a subset.</summary>
+    ''' <summary>A process a subset starts: a program with its parameters.</summary>
+    <Serializable()>
     Public Class CLS_SubsetProcessInfo
+        Public Property ProcessName As String = String.Empty
+        Public Property FullPath As String = String.Empty
+        Public Property Parameters As String = String.Empty
+        Public Property UpdateAfterExecution As Boolean
+        Public Property Visible As Boolean
     End Class
+
 End Namespace

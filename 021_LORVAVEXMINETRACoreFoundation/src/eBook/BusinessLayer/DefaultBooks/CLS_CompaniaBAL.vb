@@ -2,41 +2,59 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 
 Namespace eBook.BusinessLayer.DefaultBooks
     ''' <summary>
-    ''' The issuer's tax record (book eFact_CompanyInfo), read as the satellites call it: the
-    ''' record of the first row of the book's header table, the same columns Facturak's CLS_CompaniaDAO reads.
+    ''' The issuing company's book (eFact_CompanyInfo, one record), as the satellites read it: its
+    ''' structure and the company's data.
     ''' </summary>
     Public Class CLS_CompaniaBAL
         Public Const BookName As String = "eFact_CompanyInfo"
+        Public Const TemplateVersion As String = "3.6.6.9"
 
-        Public Property ConnectionString As String = PROCNASA.GLOBAL.CONFIG?.SystemConnectionString
+        Public Property ConnectionString As String = LORVAVEX.EVRERA.[GLOBAL].CONFIG?.SystemConnectionString
 
-        ''' <summary>The record of the first row; Nothing when the book has none.</summary>
+        ''' <summary>The book's columns, caption, length and whether each is mandatory.</summary>
+        Private Shared ReadOnly Fields As (Name As String, Caption As String, Length As Integer, Mandatory As Boolean)() = {
+            ("registeredCode", "RFC", 13, True),
+            ("registeredName", "Razón social", 250, True),
+            ("partyAddressStreet", "Calle", 80, True),
+            ("partyAddressNoExterior", "No. exterior", 30, True),
+            ("partyAddressNoInterior", "No. interior", 30, False),
+            ("partyAddressNeighborood", "Colonia", 80, True),
+            ("partyAddressLocation", "Localidad", 60, False),
+            ("partyAddresscounty", "Municipio", 60, True),
+            ("partyAddressRegion", "Estado", 60, True),
+            ("partyAddressCountry", "País", 60, True),
+            ("partyAddressZipCode", "Código postal", 10, True),
+            ("partyAddressReference", "Referencia", 60, False),
+            ("telephone", "Teléfono", 20, False)}
+
+        Public Function GetCompanyInfoBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
+            Return DefaultBookStructure.Build(AssemblyName, BookName, "Datos de la compañía contribuyente.", TemplateVersion, "companyImg", Fields)
+        End Function
+
+        ''' <summary>The company's record (the book's first document), or Nothing when there is none.</summary>
         Public Function GetCompaniaInfo() As CLS_CompaniaInfo
-            Try
-                Dim TableName As String = New eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-                Dim oTable As DataTable = EVRERA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0}", TableName), ConnectionString)
-                If oTable Is Nothing OrElse oTable.Rows.Count = 0 Then Return Nothing
-
-                Dim dr As DataRow = oTable.Rows(0)
-                Dim CompaniaInfo As New CLS_CompaniaInfo
-                CompaniaInfo.Id = dr("CompanyInfoId")
-                CompaniaInfo.Rfc = dr("registeredCode").ToString()
-                CompaniaInfo.RazonSocial = dr("registeredName").ToString()
-                CompaniaInfo.DomicilioFical.Calle = dr("partyAddressStreet").ToString()
-                CompaniaInfo.DomicilioFical.noExterior = dr("partyAddressNoExterior").ToString()
-                CompaniaInfo.DomicilioFical.noInterior = dr("partyAddressNoInterior").ToString()
-                CompaniaInfo.DomicilioFical.Colonia = dr("partyAddressNeighborood").ToString()
-                CompaniaInfo.DomicilioFical.Localidad = dr("partyAddressLocation").ToString()
-                CompaniaInfo.DomicilioFical.Municipio = dr("partyAddresscounty").ToString()
-                CompaniaInfo.DomicilioFical.Estado = dr("partyAddressRegion").ToString()
-                CompaniaInfo.DomicilioFical.Pais = dr("partyAddressCountry").ToString()
-                CompaniaInfo.DomicilioFical.CodigoPostal = dr("partyAddressZipCode").ToString()
-                CompaniaInfo.DomicilioFical.Referencia = dr("partyAddressReference").ToString()
-                CompaniaInfo.Telefono = dr("telephone").ToString()
-                Return CompaniaInfo
-            Catch ex As Exception
-                Throw New Exception(String.Format("No se pudo obtener la información del emisor : ex {0}", ex.Message))
-            End Try
+            Dim TableName As String = New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
+            Dim Table As DataTable = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM [{0}] ORDER BY [{1}]", TableName, eBOOK.DataLayer.Functions.DocumentNumberField), ConnectionString)
+            If Table Is Nothing OrElse Table.Rows.Count = 0 Then Return Nothing
+            Dim Row As DataRow = Table.Rows(0)
+            Dim Info As New CLS_CompaniaInfo With {
+                .Id = CInt(Row(eBOOK.DataLayer.Functions.DocumentNumberField)),
+                .Rfc = Row("registeredCode").ToString(),
+                .RazonSocial = Row("registeredName").ToString(),
+                .Telefono = Row("telephone").ToString()}
+            With Info.DomicilioFical
+                .Calle = Row("partyAddressStreet").ToString()
+                .noExterior = Row("partyAddressNoExterior").ToString()
+                .noInterior = Row("partyAddressNoInterior").ToString()
+                .Colonia = Row("partyAddressNeighborood").ToString()
+                .Localidad = Row("partyAddressLocation").ToString()
+                .Municipio = Row("partyAddresscounty").ToString()
+                .Estado = Row("partyAddressRegion").ToString()
+                .Pais = Row("partyAddressCountry").ToString()
+                .CodigoPostal = Row("partyAddressZipCode").ToString()
+                .Referencia = Row("partyAddressReference").ToString()
+            End With
+            Return Info
         End Function
     End Class
 End Namespace
