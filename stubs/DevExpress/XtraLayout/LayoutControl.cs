@@ -14,6 +14,8 @@ namespace DevExpress.XtraLayout
 
         public LayoutControl()
         {
+            // Like the real control, it takes a transparent background (a form's layout shows through).
+            SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             Root = new LayoutControlGroup { GroupBordersVisible = false, Name = "Root" };
         }
 

@@ -372,12 +372,14 @@ namespace SATProcessCore.Global
         }
 
         /// <summary>
-        /// Current time in Mexico central time, independent of the machine's zone.
-        /// FindSystemTimeZoneById throws if that zone id is not installed.
+        /// Current time in Mexico central time, independent of the machine's zone (found by its
+        /// Windows id, or by its IANA id where the zones go by those, as under Mono).
         /// </summary>
         public static DateTime GetDateTimeNow()
         {
-            TimeZoneInfo infoZona = TimeZoneInfo.FindSystemTimeZoneById("Central Standard Time (Mexico)");
+            TimeZoneInfo infoZona;
+            try { infoZona = TimeZoneInfo.FindSystemTimeZoneById("Central Standard Time (Mexico)"); }
+            catch (TimeZoneNotFoundException) { infoZona = TimeZoneInfo.FindSystemTimeZoneById("America/Mexico_City"); }
             DateTime zonaHoraria = TimeZoneInfo.ConvertTime(DateTime.Now.ToUniversalTime(), TimeZoneInfo.Utc, infoZona);
             return zonaHoraria;
         }

@@ -15,7 +15,7 @@ Namespace eBook.BusinessLayer
         Public Const m_FDString As String = "TEXTO"
         Public Const m_FDInteger As String = "NUMERO"
 
-        Public Overridable Property ConnectionString As String = String.Empty Implements IInternalBook.ConnectionString
+        Public Overridable Property ConnectionString As String Implements IInternalBook.ConnectionString
 
         Public Overridable ReadOnly Property BookName As String Implements IInternalBook.BookName
             Get

@@ -68,10 +68,12 @@ namespace SATProcessCore.DataLayer.Configuration.Service
             return File.Exists(PathFile) ? LoadFromFile() : DEFAULT_CONFIGURATION;
         }
 
+        /// <summary>The saved configuration; null when none was saved yet (a first installation).</summary>
         public CLS_Configuration_Info LoadFromFile()
         {
             try
             {
+                if (!File.Exists(PathFile)) return null;
                 using (FileStream stream = File.OpenRead(PathFile))
                     return (CLS_Configuration_Info)new XmlSerializer(typeof(CLS_Configuration_Info)).Deserialize(stream);
             }

@@ -1,0 +1,55 @@
+using System;
+using LORVAVEX.EVRERA;
+using LORVAVEX.EVRERA.BusinessLayer;
+using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;
+using SATProcessCore.BusinessLayer;
+using SATProcessCore.BusinessLayer.Historics;
+using Xunit;
+
+namespace SATProcessCore.Tests
+{
+    /// <summary>
+    /// The runs the service reports (resource check, download center): StartProcess registers the
+    /// run, EndProcess stores its result, closes it and sends the notifications configured for it.
+    /// </summary>
+    public class ProcessRunTests : IClassFixture<Project>
+    {
+        private readonly Project _project;
+
+        public ProcessRunTests(Project project)
+        {
+            _project = project;
+            _project.Reset();
+            GLOBAL.CONFIG = new CLS_Config99("Lorvavex", _project.Folder);
+            GLOBAL.CONFIG.Read();
+        }
+
+        [Fact]
+        public void EndedRun_KeepsItsResultAndIsClosedAsNotified()
+        {
+            var notifications = new CLS_Notifications_BAL();
+            CLS_StartProcess_Info start = notifications.StartProcess();
+            var result = new CLS_ResultadoProceso_Info("DOWNLOAD_CENTER") { Description = "Centro de descargas", Data0 = "3 documentos", SuccessExecution = true };
+
+            notifications.EndProcess(start, result);
+
+            var stored = new CLS_ResultadoProceso_BAL().GetProcessResult(start.ExecutionKey);
+            Assert.Equal("Centro de descargas", stored.Rows[0]["Description"]);
+            Assert.Equal("3 documentos", stored.Rows[0]["Data0"]);
+            CLS_ControlProceso_Info control = new CLS_ControlProceso_BAL().GetEntityObject(start.ExecutionKey);
+            Assert.True(control.Finished);
+            Assert.True(control.NotificationSent);
+        }
+
+        [Fact]
+        public void DefaultNotifications_AreCreatedOnce()
+        {
+            new CLS_Notification_BAL().VerifyDefaultNotifications();
+            new CLS_Notification_BAL().VerifyDefaultNotifications();
+
+            Assert.Equal(7, Convert.ToInt32(ProjectDb.Run(_project.System, "SELECT COUNT(*) FROM Notificaciones")));
+            Assert.Equal("SATPROCESS_RESOURCES_VERIFICATION", new CLS_Notificacion_BAL().GetEntityObject("SATPROCESS_RESOURCES_VERIFICATION").EmailTemplateName);
+        }
+    }
+}
