@@ -11,7 +11,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using System.Text;
 using System.Xml;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.QueryGenerators;
 
 namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 {
@@ -138,7 +137,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
             if (FromCHK)
             {
-                strsp1A69B = MyProject.Resources.A69B_SP;
+                strsp1A69B = ProcedureInsertBookA69B();
             }
             else
             {

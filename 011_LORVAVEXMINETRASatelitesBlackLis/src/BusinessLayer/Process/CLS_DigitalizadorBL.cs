@@ -5,7 +5,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.Business.Process;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Digitalizador;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Documento;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Process;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.EVRERA.BackgroundTask;
@@ -702,7 +701,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
 
             switch (request.ResquestType)
             {
-                case CLS_ServerZeroClient.eRequestType.STATUS:
+                case CLS_ServerZeroClient.eRequestType.ESTATUS:
                     {
                         Response.OK = true;
                         // Reports the current step, for example "2.0 - Obteniendo lista de
@@ -726,7 +725,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                     }
                     break;
 
-                case CLS_ServerZeroClient.eRequestType.STOP:
+                case CLS_ServerZeroClient.eRequestType.DETENER_PROCESO:
                     {
                         Response.OK = true;
                         Response.Description = "Detenido";

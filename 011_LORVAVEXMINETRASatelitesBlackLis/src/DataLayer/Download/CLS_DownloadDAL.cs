@@ -6,12 +6,11 @@ using System.Text;
 using System.Data.SqlClient;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.GeneralConfig;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.GeneralConfig;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.EVRERA.Delegates;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones;
 
 namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
@@ -398,7 +397,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
 
                 DataTable dt = CLS_Excel.GetCSVFile69NewLocal(DirCSVLN);
 
-                CLS_Book cls_book = new CLS_Book();
+                CoreFoundation.eBook.BusinessLayer.CLS_Book cls_book = new CoreFoundation.eBook.BusinessLayer.CLS_Book();
                 cls_book.ConnectionString = sNewConn;
                 CLS_BookInfo clS_BookInfo = new CLS_BookInfo();
                 // The book must exist on the chosen connection; its Id is stamped on every

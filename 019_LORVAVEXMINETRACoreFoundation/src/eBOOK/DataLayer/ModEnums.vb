@@ -70,6 +70,7 @@ Namespace eBOOK.DataLayer
         varchar = Text
         ''' <summary>Kind 1: numbers; the names after it are the same kind under the names the callers use.</summary>
         Number = 1
+        Valores = Number
         _Money = Number
         _NUMERIC4 = Number
         Campo_Double = Number
