@@ -19,6 +19,8 @@ using System.Data;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
+    // the browser control: inside the Core namespace the name alone means the Core.WebBrowser namespace
+    using WebBrowser = System.Windows.Forms.WebBrowser;
     /// <summary>
     /// Drives the visor session as a step machine: each finished page load in the hidden browser
     /// reads the response that just arrived, then sends the request for the current step.

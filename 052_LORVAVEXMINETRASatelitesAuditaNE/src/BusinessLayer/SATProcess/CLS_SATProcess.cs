@@ -19,6 +19,8 @@ using System.Diagnostics;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
+    // the browser control: inside the Core namespace the name alone means the Core.WebBrowser namespace
+    using WebBrowser = System.Windows.Forms.WebBrowser;
     public class CLS_SATProcess
     {
         public static CLS_GeneralConfig_Info GeneralConfig;
