@@ -141,10 +141,63 @@ CREATE TABLE [CONFIG99] (
     [OptionTypeId] INT NULL,
     [UserName] NVARCHAR(MAX) NULL,
     [CultureFormat] NVARCHAR(MAX) NULL,
-    [Theme] NVARCHAR(MAX) NULL
+    [Theme] NVARCHAR(MAX) NULL,
+    [SendStatistics] BIT NULL
 )
 GO
 
 -- The general row, empty until the client configuration is filled in.
 INSERT INTO [CONFIG99] ([UserName]) VALUES (N'')
+GO
+
+
+-- ===== Book engine catalogue (CoreFoundation; branch schema) =====
+-- The ribbon of the main windows (Estuder.DataLayer.CLS_RibbonConfiguration, on the Estuder
+-- connection): pages (FN_ItemType 0), their groups (1) and the groups' elements (2), which point at
+-- a menu option (FN_ItemId, DBNIVMEN00); FN_Code is the program the entry belongs to. The
+-- satellites' installers add theirs (RibbonAddPage/Group/Items).
+CREATE TABLE [RIBBON_CONFIG] (
+    [FN_Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [FN_Parent_Id] INT NOT NULL DEFAULT 0,
+    [FN_Name] NVARCHAR(255) NULL,
+    [FN_ItemId] INT NULL,
+    [FN_Order] INT NULL,
+    [FN_ItemType] INT NOT NULL DEFAULT 0,
+    [FN_Code] NVARCHAR(255) NULL,
+    [FN_ItemChildren] INT NOT NULL DEFAULT 0,
+    [Orden] AS ([FN_Order])
+)
+GO
+
+-- The ribbon and the menu options as the programs list them (RibbonConfiguration.GetSimpleTable:
+-- Id, ParentId, Descripcion, CodigoPrograma and TipoItem of each ribbon entry, MNU_ID its Id) and
+-- the menu option a ribbon element points at, found by program and caption
+-- (GetOptionMenu(Opcion, ProgramCode): FN_VisiblePantalla where FN_ProgramCode and FN_IdPantalla).
+CREATE VIEW [PA_VISTA_PANTALLAS_AYUDA] AS
+SELECT [FN_Id] AS [Id], [FN_Id] AS [MNU_ID], [FN_Parent_Id] AS [ParentId], [FN_Name] AS [Descripcion], [FN_Code] AS [CodigoPrograma],
+       [FN_ItemType] AS [TipoItem], NULL AS [FN_VisiblePantalla], NULL AS [FN_IdPantalla], NULL AS [FN_ProgramCode]
+FROM [RIBBON_CONFIG]
+UNION ALL
+SELECT NULL, NULL, NULL, NULL, NULL, NULL, [Id], [Opcion00], [ProgramCode00]
+FROM [DBNIVMEN00]
+GO
+
+-- The variables each module keeps (Estuder.DataLayer.CLS_ModuleVariablesDAL, on the Estuder
+-- connection), by module and name.
+CREATE TABLE [MODULE_VARS] (
+    [MODULE_NAME] NVARCHAR(MAX) NULL,
+    [VAR_NAME] NVARCHAR(MAX) NULL,
+    [VAR_DESC] NVARCHAR(MAX) NULL,
+    [VAR_TYPE] NVARCHAR(MAX) NULL,
+    [CREATE_DATE] DATETIME NULL,
+    [VAR_MODE] NVARCHAR(MAX) NULL
+)
+GO
+
+-- The option types the satellites' installers give their menu options (CLS_MENU.CreateMenuOption
+-- finds the type by name and creates no option when it is missing); PATH, the folder of a type's
+-- programs, is set at installation (empty: the program's own folder).
+INSERT INTO [EXEC02] ([GRP1], [PATH], [ICON]) VALUES (N'EXE', N'', N''), (N'custom', N'', N''), (N'FormProcess', N'', N''),
+    (N'FormLogicProcess', N'', N''), (N'REPORTE', N'', N''), (N'DASHBOARD', N'', N''), (N'INTEGRADOR', N'', N''), (N'LISTA', N'', N''),
+    (N'SUBSET', N'', N''), (N'OLAPCUBE', N'', N''), (N'BOOK', N'', N''), (N'DLL', N'', N''), (N'WEB', N'', N'')
 GO

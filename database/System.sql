@@ -187,3 +187,484 @@ CREATE TABLE SubSets (
     [Config] NVARCHAR(MAX) NULL
 )
 GO
+
+
+-- ===== Book engine catalogue (CoreFoundation eBook; branch schema) =====
+-- The templates of the books (DataLayer.CLS_Template, read and written through
+-- BusinessLayer.CLS_Template.VerifyTemplateStruct when a satellite's installer creates its books)
+-- and their fields: text, date, time and check fields (CLS_DOC_GRL01), number fields (CLS_Doc_Num03)
+-- and key fields (CLS_DOC_CVE02); CLS_MAESTRA makes each book's tables from them.
+
+CREATE TABLE [TEMPLATE_DOC] (
+    [Cve_Doc] INT IDENTITY(1,1) PRIMARY KEY,
+    [Desc_Doc] NVARCHAR(MAX) NULL,
+    [Cve_Bloq] INT NULL,
+    [Common_Template] INT NULL,
+    [PlantillaPadre] INT NULL,
+    [Alto_Pnlenc] INT NULL,
+    [Estatus] NVARCHAR(1) NULL,
+    [Ult_Acc] DATETIME NULL,
+    [Ult_Pasw] NVARCHAR(MAX) NULL,
+    [Tipo_Doc] INT NULL,
+    [Version] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [DOC_GRL01] (
+    [Id_Dato01] INT IDENTITY(1,1) PRIMARY KEY,
+    [Plantilla] INT NULL,
+    [Nom_Col] NVARCHAR(MAX) NULL,
+    [Dato_Gen] NVARCHAR(MAX) NULL,
+    [F_Obs] NVARCHAR(1) NULL,
+    [C_Dato] INT NULL,
+    [Cmp_Binding] NVARCHAR(MAX) NULL,
+    [Cmp_Filtro] NVARCHAR(MAX) NULL,
+    [Cmp_Padre] NVARCHAR(MAX) NULL,
+    [CmpBase] NVARCHAR(MAX) NULL,
+    [Tab_Bng] INT NULL,
+    [Rel_Def] NVARCHAR(1) NULL,
+    [Documentacion] NVARCHAR(MAX) NULL,
+    [Oculto] NVARCHAR(MAX) NULL,
+    [Llave] NVARCHAR(MAX) NULL,
+    [O_Dato] NVARCHAR(1) NULL,
+    [HourType] BIT NULL,
+    [Longitud] INT NULL,
+    [Page_Index] INT NULL,
+    [Multiple] NVARCHAR(1) NULL,
+    [SoloLectura] NVARCHAR(MAX) NULL,
+    [FuncionAutomatica] NVARCHAR(MAX) NULL,
+    [FuncionEsp] NVARCHAR(MAX) NULL,
+    [ValidacionEsp] NVARCHAR(MAX) NULL,
+    [Idx_Tab] INT NULL,
+    [Coord_X] INT NULL,
+    [Coord_Y] INT NULL,
+    [Width] INT NULL,
+    [Multilinea] BIT NULL,
+    [Field_is_Email] INT NULL,
+    [ActualizaChecka] NVARCHAR(MAX) NULL,
+    [Cve_Doc] INT NULL,
+    [Tipo_Sec] NVARCHAR(1) NULL,
+    [Nombre] NVARCHAR(MAX) NULL,
+    [DefValue] NVARCHAR(MAX) NULL,
+    [EnvironmentVariable] INT NULL,
+    [Unico] NVARCHAR(1) NULL,
+    [DisplayFormat] NVARCHAR(MAX) NULL,
+    [FunctionInParameters] NVARCHAR(MAX) NULL,
+    [FunctionOutParameters] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [DOC_NUM03] (
+    [Id_Num] INT IDENTITY(1,1) PRIMARY KEY,
+    [Plantilla] INT NULL,
+    [Nom_Col] NVARCHAR(MAX) NULL,
+    [Dato_Num] NVARCHAR(MAX) NULL,
+    [C_Num] INT NULL,
+    [Cmp_Binding] NVARCHAR(MAX) NULL,
+    [Cmp_Filtro] NVARCHAR(MAX) NULL,
+    [Cmp_Padre] NVARCHAR(MAX) NULL,
+    [CmpBase] NVARCHAR(MAX) NULL,
+    [Tab_Bng] INT NULL,
+    [Rel_Def] NVARCHAR(1) NULL,
+    [Documentacion] NVARCHAR(MAX) NULL,
+    [Formula] NVARCHAR(MAX) NULL,
+    [Oculto] NVARCHAR(MAX) NULL,
+    [Llave] NVARCHAR(MAX) NULL,
+    [O_Num] NVARCHAR(1) NULL,
+    [OrdenCalculo] INT NULL,
+    [Page_Index] INT NULL,
+    [Letra] NVARCHAR(MAX) NULL,
+    [LinkBook] INT NULL,
+    [LinkVista] INT NULL,
+    [SoloLectura] NVARCHAR(MAX) NULL,
+    [FuncionAutomatica] NVARCHAR(MAX) NULL,
+    [FuncionEsp] NVARCHAR(MAX) NULL,
+    [ValidacionEsp] NVARCHAR(MAX) NULL,
+    [Valida] NVARCHAR(MAX) NULL,
+    [Idx_Tab] INT NULL,
+    [Coord_X] INT NULL,
+    [Coord_Y] INT NULL,
+    [Width] INT NULL,
+    [Totalizable] BIT NULL,
+    [Cve_Doc] INT NULL,
+    [Tipo_Sec] NVARCHAR(1) NULL,
+    [Nombre] NVARCHAR(MAX) NULL,
+    [DefValue] NVARCHAR(MAX) NULL,
+    [EnvironmentVariable] INT NULL,
+    [Unico] NVARCHAR(1) NULL,
+    [DisplayFormat] NVARCHAR(MAX) NULL,
+    [FunctionInParameters] NVARCHAR(MAX) NULL,
+    [FunctionOutParameters] NVARCHAR(MAX) NULL,
+    [ActualizaChecka] BIT NULL
+)
+GO
+
+CREATE TABLE [DOC_CVE02] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Description] NVARCHAR(MAX) NULL,
+    [SectionType] NVARCHAR(1) NULL,
+    [IsMandatory] BIT NULL,
+    [HelpId] INT NULL,
+    [HelpName] NVARCHAR(MAX) NULL,
+    [ParentField] NVARCHAR(MAX) NULL,
+    [FilterField] NVARCHAR(MAX) NULL,
+    [BindingTable] INT NULL,
+    [BindingBookName] NVARCHAR(MAX) NULL,
+    [BindingField] NVARCHAR(MAX) NULL,
+    [IsKeyField] BIT NULL,
+    [TemplateId] INT NULL,
+    [FieldType] NVARCHAR(MAX) NULL,
+    [Hide] BIT NULL,
+    [ActualizaChecka] BIT NULL,
+    [IsPassword] BIT NULL,
+    [PasswordTable] INT NULL,
+    [Length] INT NULL,
+    [Validation] NVARCHAR(MAX) NULL,
+    [TabIndex] INT NULL,
+    [BaseField] INT NULL,
+    [WebService] NVARCHAR(MAX) NULL,
+    [Unique] BIT NULL,
+    [Multiple] BIT NULL,
+    [Formula] NVARCHAR(MAX) NULL,
+    [Letter] NVARCHAR(MAX) NULL,
+    [CalculationOrder] INT NULL,
+    [ReadOnly] BIT NULL,
+    [Definitive] BIT NULL,
+    [FieldName] NVARCHAR(MAX) NULL,
+    [Documentation] NVARCHAR(MAX) NULL,
+    [SpecialValidation] NVARCHAR(MAX) NULL,
+    [SpecialFunction] NVARCHAR(MAX) NULL,
+    [AutomaticSpecialFunction] BIT NULL,
+    [LinkToBook] INT NULL,
+    [LinkToBookName] NVARCHAR(MAX) NULL,
+    [View] INT NULL,
+    [DefaultValue] NVARCHAR(MAX) NULL,
+    [HourType] BIT NULL,
+    [PageIndex] INT NULL,
+    [Coord_X] INT NULL,
+    [Coord_Y] INT NULL,
+    [Width] INT NULL,
+    [IsTotalizable] BIT NULL,
+    [MultiLine] BIT NULL,
+    [IsEmail] BIT NULL,
+    [EnvironmentVariable] INT NULL,
+    [DisplayFormat] NVARCHAR(MAX) NULL,
+    [FunctionInParameters] NVARCHAR(MAX) NULL,
+    [FunctionOutParameters] NVARCHAR(MAX) NULL
+)
+GO
+
+-- The reports (CLS_Conf_ReportesDAL, CLS_ReportBAL: the satellites' installers register theirs with
+-- CLS_ReportBAL.Save and their questions; a report runs through the procedure usp_RPT_<Id> made from
+-- its SQL) and the questions a report asks before it runs (CLS_ReportQuestionDAL).
+CREATE TABLE [CONF_REPORTES] (
+    [ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [NOMBRE] NVARCHAR(MAX) NULL,
+    [CADENA] NVARCHAR(MAX) NULL,
+    [IsBasic] BIT NULL,
+    [SENTENCIASQL] NVARCHAR(MAX) NULL,
+    [REPORTEX] BIT NULL,
+    [TABLERO] INT NULL,
+    [STOREDPROC] NVARCHAR(MAX) NULL,
+    [ESTATUS] BIT NULL,
+    [COMMON_TEMPLATE] BIT NULL,
+    [GENERATEXLS] BIT NULL,
+    [GENERATEXML] BIT NULL,
+    [IdMailHelp] INT NULL,
+    [Description] NVARCHAR(MAX) NULL,
+    [ReportType] INT NULL,
+    [ActualizarPorChk] BIT NULL
+)
+GO
+
+CREATE TABLE [REPORT_QUESTIONS] (
+    [ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [VARIABLE] NVARCHAR(MAX) NULL,
+    [FilterPrompt] NVARCHAR(MAX) NULL,
+    [TIPO_DATO] NVARCHAR(MAX) NULL,
+    [TABLADATO] NVARCHAR(MAX) NULL,
+    [CAMPO] NVARCHAR(MAX) NULL,
+    [CompareOperator] NVARCHAR(MAX) NULL,
+    [DEFVALUE] NVARCHAR(MAX) NULL,
+    [ID_CONF] INT NULL,
+    [HELPID] INT NULL,
+    [EnvironmentVariable] INT NULL,
+    [SoloLectura] BIT NULL,
+    [Obligatorio] BIT NULL,
+    [FiltroPadre] NVARCHAR(MAX) NULL,
+    [AyudaMultiple] BIT NULL
+)
+GO
+
+-- Files kept for a record of the book database (CLS_FileAttach): a report's layout (ProgramSec
+-- SrcRpt, SrcDxRpt, SrcXLSPublish, dbCONF_REPORTES) or a book's file, by section and record Id.
+CREATE TABLE [FileData] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [FileName] NVARCHAR(MAX) NULL,
+    [FileData] VARBINARY(MAX) NULL,
+    [FileSize] INT NULL,
+    [AttachDate] DATETIME NULL,
+    [ContentType] NVARCHAR(MAX) NULL,
+    [ProgramSec] NVARCHAR(MAX) NULL,
+    [IdSec] INT NULL
+)
+GO
+
+-- The views over books (CLS_VIEW, described like a template) and the help look-ups (CLS_HELP,
+-- CLS_TAB_EST: up to six fields of a table, the first given back).
+CREATE TABLE [VIEW_DOC] (
+    [Cve_Doc] INT IDENTITY(1,1) PRIMARY KEY,
+    [Desc_Doc] NVARCHAR(MAX) NULL,
+    [Cve_Bloq] INT NULL,
+    [Common_Template] INT NULL,
+    [PlantillaPadre] INT NULL,
+    [Alto_Pnlenc] INT NULL,
+    [Estatus] NVARCHAR(1) NULL,
+    [Ult_Acc] DATETIME NULL,
+    [Ult_Pasw] NVARCHAR(MAX) NULL,
+    [Version] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [TabEst] (
+    [Tab_id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Clave] NVARCHAR(MAX) NULL,
+    [Descrip] NVARCHAR(MAX) NULL,
+    [TabNom] NVARCHAR(MAX) NULL,
+    [Campo1] NVARCHAR(MAX) NULL,
+    [Campo2] NVARCHAR(MAX) NULL,
+    [Campo3] NVARCHAR(MAX) NULL,
+    [Campo4] NVARCHAR(MAX) NULL,
+    [Campo5] NVARCHAR(MAX) NULL,
+    [Campo6] NVARCHAR(MAX) NULL,
+    [Header1] NVARCHAR(MAX) NULL,
+    [Header2] NVARCHAR(MAX) NULL,
+    [Header3] NVARCHAR(MAX) NULL,
+    [Header4] NVARCHAR(MAX) NULL,
+    [Header5] NVARCHAR(MAX) NULL,
+    [Header6] NVARCHAR(MAX) NULL,
+    [BLQMulti] INT NULL,
+    [FilterId] INT NULL,
+    [Estatus] INT NULL
+)
+GO
+
+-- Notes on a document's field (CLS_NOTAS_CAMPO), files kept in a document's field
+-- (CLS_FileFieldAttachmentDAO) and the file of a temporary Crystal report (CLS_FileAttach).
+CREATE TABLE [NOTAS_CAMPO] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Cve_Bloq] INT NULL,
+    [Num_Doc] INT NULL,
+    [Campo] NVARCHAR(MAX) NULL,
+    [Tipo_Sec] NVARCHAR(MAX) NULL,
+    [Renglon] INT NULL,
+    [Nota] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [FileFieldAttachment] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [FileName] NVARCHAR(MAX) NULL,
+    [FileSize] DECIMAL(18, 6) NULL,
+    [FileData] VARBINARY(MAX) NULL,
+    [UploadDate] DATETIME NULL,
+    [ContentType] NVARCHAR(MAX) NULL,
+    [BookId] INT NULL,
+    [SectionType] NVARCHAR(MAX) NULL,
+    [RowId] INT NULL,
+    [UserInitials] NVARCHAR(MAX) NULL,
+    [FieldName] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [Ef_TempCrystal] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [FileData] VARBINARY(MAX) NULL
+)
+GO
+
+-- Where a virtual book takes its data from (CLS_Conf_TransfVirtual) and how a worksheet's columns
+-- go into it (CLS_FILE_VIRTUAL_CNF_DATA, one row per column).
+CREATE TABLE [CONF_TRANSFVIRTUAL] (
+    [UId] INT IDENTITY(1,1) PRIMARY KEY,
+    [UseFile] INT NULL,
+    [UCve_bloq] INT NULL,
+    [UServidor] NVARCHAR(MAX) NULL,
+    [UUsuario] NVARCHAR(MAX) NULL,
+    [UPassword] NVARCHAR(MAX) NULL,
+    [UDatabase] NVARCHAR(MAX) NULL,
+    [UTableSchema] NVARCHAR(MAX) NULL,
+    [UTable] NVARCHAR(MAX) NULL,
+    [UKeyCol] NVARCHAR(MAX) NULL,
+    [UTabEquiv] NVARCHAR(MAX) NULL,
+    [UStoredProcedure] NVARCHAR(MAX) NULL,
+    [UAvanceAct] INT NULL,
+    [FileName] NVARCHAR(MAX) NULL,
+    [WorkSheet] NVARCHAR(MAX) NULL,
+    [Protocolo] NVARCHAR(MAX) NULL,
+    [Puerto] INT NULL,
+    [Service_Name] NVARCHAR(MAX) NULL,
+    [ProveedorBD] INT NULL
+)
+GO
+
+CREATE TABLE [FILE_VIRTUAL_CNF] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [BookCode] INT NULL,
+    [BookName] NVARCHAR(MAX) NULL,
+    [TemplateCode] INT NULL,
+    [WorkSheetName] NVARCHAR(MAX) NULL,
+    [LastImportDate] DATETIME NULL,
+    [LastFileImported] NVARCHAR(MAX) NULL,
+    [ColumnCode] INT NULL,
+    [ColumnName] NVARCHAR(MAX) NULL,
+    [ColumnType] NVARCHAR(MAX) NULL,
+    [IncludeColumn] NVARCHAR(MAX) NULL,
+    [KeyColumn] NVARCHAR(MAX) NULL,
+    [OriginalName] NVARCHAR(MAX) NULL
+)
+GO
+
+-- The dashboards (CLS_EFCONF20), their columns (CLS_DashBoard_ColumnConfiguration) and the
+-- questions they ask (CLS_DashboardQuestionDAL).
+CREATE TABLE [EFCONF20] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Nombre20] NVARCHAR(MAX) NULL,
+    [Menu20] INT NULL,
+    [ForRep20] NVARCHAR(MAX) NULL,
+    [Cvebloq20] INT NULL,
+    [NomRep20] NVARCHAR(MAX) NULL,
+    [Procedure20] NVARCHAR(MAX) NULL,
+    [BloqDet20] INT NULL,
+    [VistaDet20] INT NULL,
+    [ColNumDoc20] NVARCHAR(MAX) NULL,
+    [RutaXls20] NVARCHAR(MAX) NULL,
+    [XlsFormateado20] NVARCHAR(MAX) NULL,
+    [AttachFormateado20] BIT NULL,
+    [Prompt20] NVARCHAR(MAX) NULL,
+    [Estatus] NVARCHAR(MAX) NULL,
+    [AllowZeros] BIT NULL,
+    [crystalReports] NVARCHAR(MAX) NULL,
+    [maximoDetalleElnoroERP] BIT NULL,
+    [idReportElnoroERP] INT NULL
+)
+GO
+
+CREATE TABLE [DASHBOARD_COLUMNS] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [DashBoardId] INT NULL,
+    [ColumnName] NVARCHAR(MAX) NULL,
+    [DescriptionColumn] NVARCHAR(MAX) NULL,
+    [ColumnType] INT NULL
+)
+GO
+
+CREATE TABLE [DASHBOARD_QUESTIONS] (
+    [ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [VARIABLE] NVARCHAR(MAX) NULL,
+    [FilterPrompt] NVARCHAR(MAX) NULL,
+    [TIPO_DATO] NVARCHAR(MAX) NULL,
+    [TABLADATO] NVARCHAR(MAX) NULL,
+    [CAMPO] NVARCHAR(MAX) NULL,
+    [CompareOperator] NVARCHAR(MAX) NULL,
+    [DEFVALUE] NVARCHAR(MAX) NULL,
+    [ID_CONF] INT NULL,
+    [HELPID] INT NULL,
+    [EnvironmentVariable] INT NULL,
+    [SoloLectura] BIT NULL,
+    [Obligatorio] BIT NULL,
+    [FiltroPadre] NVARCHAR(MAX) NULL,
+    [AyudaMultiple] BIT NULL
+)
+GO
+
+-- The saved filters of a template's documents (CLS_TemplateFilters) and their fields.
+CREATE TABLE [TEMPLATE_FILTERS] (
+    [FilterId] INT IDENTITY(1,1) PRIMARY KEY,
+    [TemplateId] INT NULL,
+    [FilterDescription] NVARCHAR(MAX) NULL,
+    [FilterSelection] NVARCHAR(MAX) NULL,
+    [ModifiedQuery] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [TEMPLATE_FILTER_DETAIL] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [VariableName] NVARCHAR(MAX) NULL,
+    [Concatena] NVARCHAR(MAX) NULL,
+    [FieldName] NVARCHAR(MAX) NULL,
+    [FieldDescription] NVARCHAR(MAX) NULL,
+    [FieldBookType] NVARCHAR(MAX) NULL,
+    [SectionType] NVARCHAR(MAX) NULL,
+    [Operator] NVARCHAR(MAX) NULL,
+    [DefValue] NVARCHAR(MAX) NULL,
+    [Ask] BIT NULL,
+    [EnvironmentVariable] INT NULL,
+    [SoloLectura] BIT NULL,
+    [Obligatorio] BIT NULL,
+    [FieldHelpId] INT NULL,
+    [FilterId] INT NULL
+)
+GO
+
+-- The engine's session variables (CLS_SESS_VARS over CLS_SESSVARS_HDR and CLS_SESSVARS_DET) and the
+-- workspace of a report session (CLS_SessWorkSpace).
+CREATE TABLE [SESSVARS_HDR] (
+    [Session_Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Create_Date] DATETIME NULL,
+    [Create_User] NVARCHAR(MAX) NULL,
+    [Session_Status] INT NULL
+)
+GO
+
+CREATE TABLE [SESSVARS_DET] (
+    [Det_Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Session_Id] INT NULL,
+    [Var_Name] NVARCHAR(MAX) NULL,
+    [Var_Value] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [ebk_sessworkspace] (
+    [ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [WSREPORT_ID] INT NULL,
+    [USER_INI] NVARCHAR(50) NULL,
+    [CHAIN] NVARCHAR(2000) NULL,
+    [CHAIN1] NVARCHAR(2000) NULL,
+    [CHAIN2] NVARCHAR(2000) NULL,
+    [SQLSTATEMENT] NVARCHAR(2000) NULL,
+    [SQLST1] NVARCHAR(2000) NULL,
+    [SQLST2] NVARCHAR(2000) NULL,
+    [ACTUAL_PROMPTS] NVARCHAR(MAX) NULL,
+    [FILTER_SELECTION] NVARCHAR(MAX) NULL,
+    [ADITIONAL_INFO1] NVARCHAR(MAX) NULL,
+    [ADITIONAL_INFO2] NVARCHAR(MAX) NULL,
+    [ADITIONAL_INFO3] NVARCHAR(MAX) NULL
+)
+GO
+
+-- The CRM lists: which master book a list book reads (CLS_CRM_LISTCATALOG) and the master's fields
+-- it shows (CLS_CRM_LISTMASTERFIELDS); the field relations of a template's complementary control
+-- (CLS_ComplementaryTemplateControls.GetControlRelations).
+CREATE TABLE [CRM_LISTCATALOG] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [ListBookId] INT NULL,
+    [MasterBookId] INT NULL
+)
+GO
+
+CREATE TABLE [CRM_LISTMASTERFIELDS] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [ListBookId] INT NULL,
+    [FieldName] NVARCHAR(MAX) NULL,
+    [BookName] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [COMPLEMENTARY_CONTROL_RELATIONS] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [ControlId] INT NULL,
+    [BookSourceField] NVARCHAR(MAX) NULL,
+    [TargetPrompt] NVARCHAR(MAX) NULL
+)
+GO

@@ -29,6 +29,21 @@ sealed class SqliteRewriter
     public string Rewrite(List<Tok> toks)
     {
         var t = Names(toks);
+        // DELETE a FROM t a WHERE ... becomes DELETE FROM t AS a WHERE ...
+        if (t.Count > 4 && t[0].Is("DELETE") && t[1].IsName && !t[1].Is("FROM") && t[2].Is("FROM"))
+        {
+            int a = t.FindIndex(4, x => x.IsName && x.Text.Equals(t[1].Text, StringComparison.OrdinalIgnoreCase));
+            if (a > 0 && !t[a - 1].Is("AS")) t.Insert(a, new Tok(TK.Word, "AS"));
+            t.RemoveAt(1);
+        }
+        // INSERT ... OUTPUT inserted.c VALUES/SELECT ... becomes INSERT ... VALUES/SELECT ... RETURNING c
+        int output = t.Count > 0 && t[0].Is("INSERT") ? t.FindIndex(x => x.Is("OUTPUT")) : -1;
+        int source = output < 0 ? -1 : t.FindIndex(output, x => x.Is("VALUES") || x.Is("SELECT") || x.Is("DEFAULT"));
+        if (source > 0)
+        {
+            var cols = t.GetRange(output + 1, source - output - 1).Where((x, k) => !x.Is("inserted") && !(x.IsOp(".") && t[output + k].Is("inserted"))).ToList();
+            t = t.Take(output).Concat(t.Skip(source)).Append(new Tok(TK.Word, "RETURNING")).Concat(cols).ToList();
+        }
         // T-SQL lets DELETE go without FROM and INSERT without INTO
         if (t.Count > 1 && t[0].Is("DELETE") && !t[1].Is("FROM")) t.Insert(1, new Tok(TK.Word, "FROM"));
         if (t.Count > 1 && t[0].Is("INSERT") && !t[1].Is("INTO")) t.Insert(1, new Tok(TK.Word, "INTO"));
@@ -351,6 +366,18 @@ sealed class SqliteRewriter
                         new Tok(TK.Word, "tsql_objname"), new Tok(TK.Op, "(", false) });
                     o.AddRange(Functions(args[0]));
                     o.Add(new Tok(TK.Op, ")", false));
+                    o.Add(new Tok(TK.Op, ")", false));
+                    i = close;
+                    continue;
+                }
+                case "COL_LENGTH":
+                {
+                    // the column's declared length (0 for types without one), NULL when the table has no such column
+                    var args = Split(t, i + 2, close);
+                    o.AddRange(TSqlLexer.Lex("(SELECT length FROM syscolumns WHERE id = (SELECT id FROM sysobjects WHERE name = tsql_objname("));
+                    o.AddRange(Functions(args[0]));
+                    o.AddRange(TSqlLexer.Lex(")) AND name COLLATE NOCASE = "));
+                    o.AddRange(Functions(args[1]));
                     o.Add(new Tok(TK.Op, ")", false));
                     i = close;
                     continue;

@@ -91,7 +91,7 @@ Namespace Common.DataLayer
             Dim EntityType As Type = Entity.GetType()
             For Each Pair As KeyValuePair(Of String, String) In Columns(EntityType)
                 If Not Row.Table.Columns.Contains(Pair.Value) OrElse IsDBNull(Row(Pair.Value)) Then Continue For
-                Dim Prop As PropertyInfo = EntityType.GetProperty(Pair.Key)
+                Dim Prop As PropertyInfo = PropertyOf(EntityType, Pair.Key)
                 Dim PropType As Type = If(Nullable.GetUnderlyingType(Prop.PropertyType), Prop.PropertyType)
                 Dim Value As Object = Row(Pair.Value)
                 If PropType.IsEnum Then
@@ -122,8 +122,19 @@ Namespace Common.DataLayer
             Return ToEntity(Of T)(Table.Rows(0))
         End Function
 
+        ''' <summary>The property of this name; a Shadows property hides the one of the base class.</summary>
+        Friend Function PropertyOf(ByVal EntityType As Type, ByVal Name As String) As PropertyInfo
+            Dim Current As Type = EntityType
+            Do While Current IsNot Nothing
+                Dim Found As PropertyInfo = Current.GetProperty(Name, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
+                If Found IsNot Nothing Then Return Found
+                Current = Current.BaseType
+            Loop
+            Return Nothing
+        End Function
+
         Private Function ColumnValue(ByVal Entity As Object, ByVal PropertyName As String) As Object
-            Dim Value As Object = Entity.GetType().GetProperty(PropertyName).GetValue(Entity, Nothing)
+            Dim Value As Object = PropertyOf(Entity.GetType(), PropertyName).GetValue(Entity, Nothing)
             If Value IsNot Nothing AndAlso Value.GetType().IsEnum Then Return Convert.ToInt32(Value)
             If TypeOf Value Is Char Then Return If(CChar(Value) = ControlChars.NullChar, CObj(DBNull.Value), CStr(Value))
             If TypeOf Value Is Date AndAlso CDate(Value) < New Date(1753, 1, 1) Then Return DBNull.Value

@@ -1,4 +1,4 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+﻿Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace eBook.DataLayer
@@ -25,7 +25,7 @@ Namespace eBook.DataLayer
 
         ''' <summary>Marks the help inactive.</summary>
         Public Function DeleteLogic(ByVal HelpId As Integer) As Integer
-            Return Execute(ConnectionString, String.Format("UPDATE [{0}] SET [Status] = @p1 WHERE [{1}] = @p0", TableName, CLS_TabEstInfo.FieldName.Id), HelpId, CInt(CLS_TabEstInfo.eStatus.Inactive))
+            Return Execute(ConnectionString, String.Format("UPDATE [{0}] SET [{2}] = @p1 WHERE [{1}] = @p0", TableName, CLS_TabEstInfo.FieldName.Id, CLS_TabEstInfo.FieldName.Status), HelpId, CInt(CLS_TabEstInfo.eStatus.Inactive))
         End Function
 
         Public Function FindBy(ByVal Help As CLS_TabEstInfo) As List(Of CLS_TabEstInfo)
@@ -33,8 +33,8 @@ Namespace eBook.DataLayer
         End Function
 
         Public Function GetSimpleHelpTable() As DataTable
-            Return GetTable(ConnectionString, String.Format("SELECT [{1}] AS [Id], [{2}] AS [Clave], [{3}] AS [Descripcion] FROM [{0}] WHERE [Status] = @p0 ORDER BY [{2}]",
-                                                            TableName, CLS_TabEstInfo.FieldName.Id, CLS_TabEstInfo.FieldName.Code, CLS_TabEstInfo.FieldName.Description), CInt(CLS_TabEstInfo.eStatus.Active))
+            Return GetTable(ConnectionString, String.Format("SELECT [{1}] AS [Id], [{2}] AS [Clave], [{3}] AS [Descripcion] FROM [{0}] WHERE [{4}] = @p0 ORDER BY [{2}]",
+                                                            TableName, CLS_TabEstInfo.FieldName.Id, CLS_TabEstInfo.FieldName.Code, CLS_TabEstInfo.FieldName.Description, CLS_TabEstInfo.FieldName.Status), CInt(CLS_TabEstInfo.eStatus.Active))
         End Function
 
         ''' <summary>The columns the help shows, in order.</summary>
@@ -72,11 +72,11 @@ Namespace eBook.DataLayer
 
         ''' <summary>The helps that read from several books.</summary>
         Public Function GetBookRelations() As DataTable
-            Return GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE COALESCE([MultipleBookId], 0) > 0", TableName))
+            Return GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE COALESCE([{1}], 0) > 0", TableName, CLS_TabEstInfo.FieldName.MultipleBookId))
         End Function
 
         Public Function GetBookRelations(ByVal MasterBookId As Integer) As DataTable
-            Return GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [MultipleBookId] = @p0", TableName), MasterBookId)
+            Return GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [{1}] = @p0", TableName, CLS_TabEstInfo.FieldName.MultipleBookId), MasterBookId)
         End Function
     End Class
 End Namespace
