@@ -175,10 +175,12 @@ GO
 -- (GetOptionMenu(Opcion, ProgramCode): FN_VisiblePantalla where FN_ProgramCode and FN_IdPantalla).
 CREATE VIEW [PA_VISTA_PANTALLAS_AYUDA] AS
 SELECT [FN_Id] AS [Id], [FN_Id] AS [MNU_ID], [FN_Parent_Id] AS [ParentId], [FN_Name] AS [Descripcion], [FN_Code] AS [CodigoPrograma],
-       [FN_ItemType] AS [TipoItem], NULL AS [FN_VisiblePantalla], NULL AS [FN_IdPantalla], NULL AS [FN_ProgramCode]
+       [FN_ItemType] AS [TipoItem], CAST(NULL AS INT) AS [FN_VisiblePantalla], CAST(NULL AS NVARCHAR(MAX)) AS [FN_IdPantalla],
+       CAST(NULL AS NVARCHAR(MAX)) AS [FN_ProgramCode]
 FROM [RIBBON_CONFIG]
 UNION ALL
-SELECT NULL, NULL, NULL, NULL, NULL, NULL, [Id], [Opcion00], [ProgramCode00]
+SELECT CAST(NULL AS INT), CAST(NULL AS INT), CAST(NULL AS INT), CAST(NULL AS NVARCHAR(255)), CAST(NULL AS NVARCHAR(255)), CAST(NULL AS INT),
+       [Id], [Opcion00], [ProgramCode00]
 FROM [DBNIVMEN00]
 GO
 

@@ -71,6 +71,8 @@ Namespace CHK_NET.DataLayer
                     Dim Column As Match = Regex.Match(Definition, "^\s*\[?(\w+)\]?\s+(.*)$", RegexOptions.Singleline)
                     If Not Column.Success OrElse Regex.IsMatch(Column.Groups(1).Value, "^(CONSTRAINT|PRIMARY|UNIQUE|FOREIGN|CHECK|INDEX)$", RegexOptions.IgnoreCase) Then Continue For
                     Dim Rest As String = Column.Groups(2).Value
+                    ' A computed column (Name AS (expression)) is made by the script alone.
+                    If Regex.IsMatch(Rest, "^AS\b", RegexOptions.IgnoreCase) Then Continue For
                     Dim Row As GeneralTables.DatabaseSchemaRow = CType(Table.NewRow(), GeneralTables.DatabaseSchemaRow)
                     Row.FieldName = Column.Groups(1).Value
                     Row.SQLTypeName = Regex.Match(Rest, "^\[?\w+\]?(\s*\([^)]*\))?").Value.Replace("[", "").Replace("]", "")
