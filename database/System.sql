@@ -668,3 +668,13 @@ CREATE TABLE [COMPLEMENTARY_CONTROL_RELATIONS] (
     [TargetPrompt] NVARCHAR(MAX) NULL
 )
 GO
+
+-- The folio count of each book as a satellite's list import leaves it (BlackListsNET
+-- CLS_DownloadDAL.UpdateFolioActual: TotalFolios and LastUpdated by BookName).
+CREATE TABLE [Books] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [BookName] NVARCHAR(255) NULL,
+    [TotalFolios] INT NULL,
+    [LastUpdated] DATETIME NULL
+)
+GO
