@@ -29,7 +29,9 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' <summary>Creates the trigger in the database from its script, replacing one of the same name.</summary>
         Public Function UpdateSQLBDD_Trigger(ByVal TriggerInfo As CLS_TriggersSQL_Info) As Boolean
             If String.IsNullOrWhiteSpace(TriggerInfo.TriggerScript) Then Return False
-            Dim Exists As Boolean = Convert.ToInt32(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("SELECT COUNT(*) FROM sysobjects WHERE name = '{0}' AND xtype = 'TR'", TriggerInfo.Name.Replace("'", "''")), ConnectionString)) > 0
+            Dim Query As New System.Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM sysobjects WHERE name = @name AND xtype = 'TR'")
+            Query.Parameters.AddWithValue("@name", TriggerInfo.Name)
+            Dim Exists As Boolean = Convert.ToInt32(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(Query, ConnectionString)) > 0
             If Exists Then PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("DROP TRIGGER [{0}]", TriggerInfo.Name), ConnectionString)
             PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(TriggerInfo.TriggerScript, ConnectionString)
             Return True

@@ -288,8 +288,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         /// </summary>
         public String getConnectionMinetraCorp(Int32 projectID) {
             try {
-                var cmd = string.Format("SELECT * FROM DBPROJECTS WHERE PROJECTID={0}", projectID);
-                var table = SqlHelper.ExecuteDatatable(cmd, LORVAVEX.EVRERA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString, 999);
+                var table = SqlHelper.ExecuteDatatable("SELECT * FROM DBPROJECTS WHERE PROJECTID = @projectID", new System.Collections.Hashtable { { "@projectID", projectID } }, LORVAVEX.EVRERA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString, 999);
 
                 var bl = new LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project();
                 var projectInfo = bl.GetEntityObjectDecrypt(table.Rows[0]);
