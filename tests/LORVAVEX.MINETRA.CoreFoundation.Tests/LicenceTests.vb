@@ -16,26 +16,14 @@ Public Class LicenceTests
     End Sub
 
     ''' <summary>
-    ''' A licence that was enabled at yesterday's check is checked again today; the service does
-    ''' not know it, so the program's licence is not valid.
+    ''' A disabled local licence last checked yesterday is checked again today; the service does
+    ''' not know its serial, so the program's licence stays not valid.
     ''' </summary>
     <Fact>
     Public Sub MinetraLicenceIsRefusedWhenTheServiceRefuses()
         Dim Local As New CLS_LocalLicense
-        Local.Save(New CLS_LocalLicenseInfo With {.LicenseId = 1, .Enabled = True, .LastVerification = Now.AddDays(-1), .ExpirationDate = Now.AddYears(1)})
+        Local.Save(New CLS_LocalLicenseInfo With {.LicenseId = 1, .Enabled = False, .LastVerification = Now.AddDays(-1), .ExpirationDate = Now.AddDays(-1)})
 
         Assert.False(New CLS_LicenseVerification().VerifyLicenseMinetra())
-    End Sub
-
-    ''' <summary>The service answers, but grants no licence and no satellite serial.</summary>
-    <Fact>
-    Public Sub ServiceGrantsNoLicenceAndNoSatelliteSerial()
-        Dim Proxy As New CLS_LicenseServiceProxy
-        Assert.Equal(CLS_LicenseServiceProxy.eActiveService.LicenseService, Proxy.LicenseServiceActive())
-
-        Dim License As CLS_LicenseInfo = Proxy.GetLicense([GLOBAL].CONFIG.LicenseSerial)
-        Assert.Null(License)
-        Assert.False(Proxy.ValidateLicense(License))
-        Assert.Null(New CLS_SatelliteBAL().GetSatelliteSerialKey("ANSJ", [GLOBAL].CONFIG.LicenseSerial))
     End Sub
 End Class

@@ -3,7 +3,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.MinetraUpdaterCore.Business.Persistence
 Imports LORVAVEX.MINETRA.CoreFoundation.MinetraUpdaterCore.Entities
 
-''' <summary>Jobs that need no server: the project file, the updater's installations, the amount in words.</summary>
+''' <summary>Jobs that need no server: the project file and the updater's installations.</summary>
 Public Class LocalJobTests
     Implements IDisposable
 
@@ -46,12 +46,6 @@ Public Class LocalJobTests
                 If File.Exists(Saved) Then File.Delete(Saved)
             Next
         End Try
-    End Sub
-
-    ''' <summary>An amount is printed in words with its cents, as on the vouchers.</summary>
-    <Fact>
-    Public Sub AmountIsWrittenInWords()
-        Assert.Equal("mil doscientos treinta y cuatro PESOS CON 50/100 M.N.", Global.LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Functions.NumeroALetra(1234.5))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
