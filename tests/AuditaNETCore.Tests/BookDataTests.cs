@@ -58,7 +58,7 @@ namespace AuditaNETCore.Tests
         public void Article69VerificationHistoryIsKeptInItsBook()
         {
             string cs = GLOBAL.CONFIG.SystemConnectionString;
-            SqlHelper.ExecuteNonQuery("CREATE TABLE HistorialVerificacionArticulo69 ([Num_Doc] INT NOT NULL PRIMARY KEY, [Doc_Cve_Doc] INT NULL, [Dato_Id] INT NULL, [Bok_Cve_Bol] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, "
+            SqlHelper.ExecuteNonQuery("CREATE TABLE HistorialVerificacionArticulo69 ([CVE_ENC] INT NULL, [CVE_BLOQ] INT NULL, [Num_Doc] INT NOT NULL PRIMARY KEY, [Dato_Id] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, "
                 + "FechaVerificacion datetime, TotalVericacion int, CantidadEncontrados int, CantidadRFCProveedores int, TotalComprobantesProveedores int, MontoTotalProveedores float, "
                 + "CantidadRFCClientes int, TotalComprobantesClientes int, MontoTotalClientes float, TotalComprobantes int, MontoTotalFacturas float, Articulo varchar(10), Message varchar(200), Accion varchar(50))", cs);
             var history = new CLS_HistorialVerificacionArticulo69DAL();

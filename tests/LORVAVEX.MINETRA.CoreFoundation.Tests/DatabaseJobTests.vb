@@ -67,12 +67,11 @@ Public Class DatabaseJobTests
     ''' <summary>A document and its line added to a book's tables are numbered and stored together.</summary>
     <Fact>
     Public Sub BookDatasetStoresANewDocumentWithItsLine()
-        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(
-            "CREATE TABLE [UsoCFDI] ([Num_Doc] INT NOT NULL PRIMARY KEY, [Doc_Cve_Doc] INT NULL, [Dato_Id] INT NULL, [Bok_Cve_Bol] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, [Clave] NVARCHAR(10) NULL)", [GLOBAL].CONFIG.SystemConnectionString)
-        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(
-            "CREATE TABLE [UsoCFDI_DET] ([Num_Doc] INT NOT NULL, [Num_Lin] INT NOT NULL, [Doc_Cve_Doc] INT NULL, [Bok_Cve_Bol] INT NULL, [Regimen] NVARCHAR(10) NULL)", [GLOBAL].CONFIG.SystemConnectionString)
         Dim Book As New eBook.EntityObjects.CLS_BookInfo With {.Name = "UsoCFDI", .HeaderTableName = "UsoCFDI", .DetailTableName = "UsoCFDI_DET"}
         Book.Id = New eBOOK.DataLayer.CLS_Conf_Bloq().Insert(Book)
+        Assert.True(New eBOOK.DataLayer.CLS_MAESTRA().CreateBookTablesOnlyFixedFields(Book.Id))
+        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("ALTER TABLE [UsoCFDI] ADD [Clave] NVARCHAR(10) NULL", [GLOBAL].CONFIG.SystemConnectionString)
+        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("ALTER TABLE [UsoCFDI_DET] ADD [Regimen] NVARCHAR(10) NULL", [GLOBAL].CONFIG.SystemConnectionString)
 
         Dim Data As New eBook.BusinessLayer.CLS_BookDataset(Book.Id, "Num_Doc > 0", "", True)
         Dim Header As DataRow = Data.HeaderTable.NewRow()

@@ -24,7 +24,7 @@ namespace SATProcessCore.Tests
             GLOBAL.CONFIG = new CLS_Config99("Lorvavex", _project.Folder);
             GLOBAL.CONFIG.Read();
             Directory.CreateDirectory(_folder);
-            ProjectDb.Run(_project.System, "IF OBJECT_ID(N'gMaestraSAT', N'U') IS NULL CREATE TABLE gMaestraSAT ([Num_Doc] INT NOT NULL PRIMARY KEY, [Doc_Cve_Doc] INT NULL, [Dato_Id] INT NULL, [Bok_Cve_Bol] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, " +
+            ProjectDb.Run(_project.System, "IF OBJECT_ID(N'gMaestraSAT', N'U') IS NULL CREATE TABLE gMaestraSAT ([CVE_ENC] INT NULL, [CVE_BLOQ] INT NULL, [Num_Doc] INT NOT NULL PRIMARY KEY, [Dato_Id] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, " +
                 "UUIDSAT NVARCHAR(36), RFCEmisorSAT NVARCHAR(13), RFCReceptorSAT NVARCHAR(13), FechaFacturacionSAT DATETIME, FechaCertificacionSAT DATETIME, FechaTimbradoSAT DATETIME, AnioSAT INT, MesSAT INT, OrigenSAT NVARCHAR(20), CanceladoSAT BIT)");
         }
 

@@ -43,10 +43,13 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
             return dt;
         }
 
+        /// <summary>The book's header table is BK_EstatusInvestigacion, whose key BK_EstatusInvestigacion_Id the DAL reads.</summary>
         public CLS_BookStructure GetBookStructure(string AssemblyName)
         {
-            return CLS_BookStructureBuilder.Build(AssemblyName, CLS_EstatusInvestigacionDAL.BookName, "Estatus de investigación", "1.0.0.0",
+            CLS_BookStructure structure = CLS_BookStructureBuilder.Build(AssemblyName, CLS_EstatusInvestigacionDAL.BookName, "Estatus de investigación", "1.0.0.0",
                 CLS_BookStructureBuilder.Texts("BK_Estatus_EstatusInvestigacion", "BK_Descripcion_EstatusInvestigacion"));
+            structure.Book.HeaderTableName = "BK_" + CLS_EstatusInvestigacionDAL.BookName;
+            return structure;
         }
     }
 }

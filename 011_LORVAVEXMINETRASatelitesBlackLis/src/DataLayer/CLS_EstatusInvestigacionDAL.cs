@@ -81,9 +81,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 if (!string.IsNullOrEmpty(headerTableName))
                 {
                     // Each row is mapped through the DataRow overload, which reads
-                    // BK_EstatusInvestigacion_Id, so the table must expose that column as well as
-                    // the aliased one.
-                    foreach (System.Data.DataRow row in SqlHelper.ExecuteDatatable($"select *, {BookName}_Id as Id from {headerTableName}", this.ConnectionString).Rows)
+                    // BK_EstatusInvestigacion_Id, the key of the header table aliased here.
+                    foreach (System.Data.DataRow row in SqlHelper.ExecuteDatatable($"select *, {headerTableName}_Id as Id from {headerTableName}", this.ConnectionString).Rows)
                         entity.Add(this.GetEntityObject(row));
                 }
 

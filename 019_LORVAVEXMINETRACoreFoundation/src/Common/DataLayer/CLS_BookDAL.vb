@@ -33,7 +33,7 @@ Namespace Common.DataLayer
                 Wanted.Add(String.Format("[{0}] {1} NULL", Pair.Value, SqlType(GetType(T).GetProperty(Pair.Key).PropertyType)))
             Next
             If Not PROCNASA.DataAccess.SqlHelper.TableExists(Name, ConnectionString) Then
-                Execute(ConnectionString, String.Format("CREATE TABLE [{0}] ({1})", Name, String.Join(", ", Functions.HeaderFixedFields.Concat(Wanted))))
+                Execute(ConnectionString, String.Format("CREATE TABLE [{0}] ({1})", Name, Functions.ColumnList(Functions.HeaderFixedFields(Name), Wanted)))
             Else
                 For Each Definition As String In Wanted
                     Dim Column As String = Definition.Substring(1, Definition.IndexOf("]"c) - 1)

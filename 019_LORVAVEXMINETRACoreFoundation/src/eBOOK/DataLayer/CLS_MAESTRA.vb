@@ -36,7 +36,7 @@ Namespace eBOOK.DataLayer
 
         ''' <summary>Creates the header table with the fixed fields and the header fields of the template; 1 when created, 0 when it existed.</summary>
         Public Function CreateTabEnc(ByVal HeaderTableName As String, ByVal TemplateId As Integer) As Integer
-            Return CreateTable(HeaderTableName, Functions.HeaderFixedFields, TemplateFields(TemplateId, "E"c))
+            Return CreateTable(HeaderTableName, Functions.HeaderFixedFields(HeaderTableName), TemplateFields(TemplateId, "E"c))
         End Function
 
         ''' <summary>Creates the detail table with the fixed fields and the detail fields of the template.</summary>
@@ -48,7 +48,8 @@ Namespace eBOOK.DataLayer
         Public Function CreateBookTablesOnlyFixedFields(ByVal BookId As Integer) As Boolean
             Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(BookId)
             If Book Is Nothing Then Return False
-            CreateTable(If(String.IsNullOrEmpty(Book.HeaderTableName), String.Format("T_{0}", Book.Id), Book.HeaderTableName), Functions.HeaderFixedFields, New List(Of String))
+            Dim HeaderTableName As String = If(String.IsNullOrEmpty(Book.HeaderTableName), String.Format("T_{0}", Book.Id), Book.HeaderTableName)
+            CreateTable(HeaderTableName, Functions.HeaderFixedFields(HeaderTableName), New List(Of String))
             CreateTable(If(String.IsNullOrEmpty(Book.DetailTableName), String.Format("TD_{0}", Book.Id), Book.DetailTableName), Functions.DetailFixedFields, New List(Of String))
             Return True
         End Function
@@ -62,7 +63,7 @@ Namespace eBOOK.DataLayer
                 If Not PROCNASA.DataAccess.SqlHelper.TableExists(Pair.Value, ConnectionString) Then Continue For
                 For Each Definition As String In TemplateFields(TemplateId, Pair.Key)
                     Dim Column As String = Definition.Substring(1, Definition.IndexOf("]"c) - 1)
-                    If Not PROCNASA.DataAccess.SqlHelper.TableContainsColumn(Pair.Value, Column, ConnectionString) Then
+                    If Not Functions.IsFixedColumn(Column, Pair.Value) AndAlso Not PROCNASA.DataAccess.SqlHelper.TableContainsColumn(Pair.Value, Column, ConnectionString) Then
                         Execute(ConnectionString, String.Format("ALTER TABLE [{0}] ADD {1}", Pair.Value, Definition))
                     End If
                 Next
@@ -87,7 +88,7 @@ Namespace eBOOK.DataLayer
 
         Private Function CreateTable(ByVal TableName As String, ByVal FixedFields As String(), ByVal Fields As List(Of String)) As Integer
             If PROCNASA.DataAccess.SqlHelper.TableExists(TableName, ConnectionString) Then Return 0
-            Execute(ConnectionString, String.Format("CREATE TABLE [{0}] ({1})", TableName, String.Join(", ", FixedFields.Concat(Fields))))
+            Execute(ConnectionString, String.Format("CREATE TABLE [{0}] ({1})", TableName, Functions.ColumnList(FixedFields, Fields)))
             Return 1
         End Function
     End Class

@@ -3,17 +3,20 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Namespace eBOOK.DataLayer
     ''' <summary>
     ''' Storage of documents in books. A book's header table holds one row per document, numbered
-    ''' by Num_Doc (also kept in Doc_Cve_Doc and Dato_Id), with the book's Id in Bok_Cve_Bol and
-    ''' Assem_Status 0 while the document is alive; its detail table holds the document's lines.
+    ''' by Num_Doc (also kept in CVE_ENC and Dato_Id), with the book's Id in CVE_BLOQ and
+    ''' Assem_Status 0 while the document is alive; its detail table holds the document's lines
+    ''' (CONT_DET), with the document's number in Num_Doc and CVE_ENC. Both tables give the number
+    ''' also as Id, the header as its table's name plus _Id and the detail as Cabecero_id; the header
+    ''' gives number and book as Doc_Cve_Doc and Bok_Cve_Bol too: the names their readers use.
     ''' </summary>
     Public Module Functions
 
         Public Const DocumentNumberField As String = "Num_Doc"
-        Public Const DocumentKeyField As String = "Doc_Cve_Doc"
+        Public Const DocumentKeyField As String = "CVE_ENC"
         Public Const DataIdField As String = "Dato_Id"
-        Public Const BookIdField As String = "Bok_Cve_Bol"
+        Public Const BookIdField As String = "CVE_BLOQ"
         Public Const StatusField As String = "Assem_Status"
-        Public Const LineNumberField As String = "Num_Lin"
+        Public Const LineNumberField As String = "CONT_DET"
 
         ''' <summary>Values written into the template field tables for yes/no settings.</summary>
         Public Const Constante_ValorSi As String = "SI"
@@ -32,17 +35,33 @@ Namespace eBOOK.DataLayer
         Public Const Constant_FieldDataType As String = "DATA_TYPE"
         Public Const Constant_FieldLenght As String = "CHARACTER_MAXIMUM_LENGTH"
 
-        Friend ReadOnly HeaderFixedFields As String() = {
-            "[Num_Doc] INT NOT NULL PRIMARY KEY", "[Doc_Cve_Doc] INT NULL", "[Dato_Id] INT NULL", "[Bok_Cve_Bol] INT NULL", "[Assem_Status] INT NOT NULL DEFAULT 0"}
+        ''' <summary>The fixed columns of a header table (the satellites' CVE_ENC to CONT_ENC first).</summary>
+        Friend Function HeaderFixedFields(ByVal TableName As String) As String()
+            Return {"[CVE_ENC] INT NULL", "[CVE_BLOQ] INT NULL", "[Num_Doc] INT NOT NULL PRIMARY KEY", "[FHA_ALTA] DATETIME NULL", "[FHA_CAMBIO] DATETIME NULL", "[USUARIO] NVARCHAR(50) NULL",
+                    "[ULTIMOUSR] NVARCHAR(50) NULL", "[ACTUALIZADO] BIT NULL", "[NUMDOCPADRE] INT NULL", "[BLQPADRE] INT NULL", "[CONT_ENC] INT NULL", "[Dato_Id] INT NULL",
+                    "[Assem_Status] INT NOT NULL DEFAULT 0", "[Id] AS ([Num_Doc])", String.Format("[{0}_Id] AS ([Num_Doc])", TableName), "[Doc_Cve_Doc] AS ([Num_Doc])", "[Bok_Cve_Bol] AS ([CVE_BLOQ])"}
+        End Function
         Friend ReadOnly DetailFixedFields As String() = {
-            "[Num_Doc] INT NOT NULL", "[Num_Lin] INT NOT NULL", "[Doc_Cve_Doc] INT NULL", "[Bok_Cve_Bol] INT NULL"}
+            "[CVE_BLOQ] INT NULL", "[CVE_ENC] INT NULL", "[Num_Doc] INT NOT NULL", "[FHA_ALTA] DATETIME NULL", "[FHA_CAMBIO] DATETIME NULL", "[ACTUALIZADO] BIT NULL",
+            "[USUARIO] NVARCHAR(50) NULL", "[CONT_DET] INT NULL", "[Id] AS ([Num_Doc])", "[Cabecero_id] AS ([Num_Doc])"}
 
-        ''' <summary>Names a template field may not take, because the book tables use them.</summary>
+        ''' <summary>Names a template field may not take, because the book tables fill them.</summary>
         Public ReadOnly Property ReservedNames As String()
             Get
-                Return {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField, LineNumberField}
+                Return {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField, LineNumberField, "Id", "Doc_Cve_Doc", "Bok_Cve_Bol", "Cabecero_id"}
             End Get
         End Property
+
+        ''' <summary>Whether the table fills the column itself: a value given for it is not written.</summary>
+        Friend Function IsFixedColumn(ByVal Name As String, ByVal TableName As String) As Boolean
+            Return Array.Exists(ReservedNames, Function(n) String.Equals(n, Name, StringComparison.OrdinalIgnoreCase)) OrElse String.Equals(Name, TableName & "_Id", StringComparison.OrdinalIgnoreCase)
+        End Function
+
+        ''' <summary>The columns of a new book table: the fixed ones, then those of the fields that are not one of them.</summary>
+        Friend Function ColumnList(ByVal FixedFields As String(), ByVal Fields As IEnumerable(Of String)) As String
+            Dim Name As Func(Of String, String) = Function(d) d.Substring(0, d.IndexOf("]"c) + 1)
+            Return String.Join(", ", FixedFields.Concat(Fields.Where(Function(f) Not FixedFields.Any(Function(x) String.Equals(Name(x), Name(f), StringComparison.OrdinalIgnoreCase)))))
+        End Function
 
         Private Function Connection(ByVal ConnectionString As String) As String
             Return If(String.IsNullOrEmpty(ConnectionString), PROCNASA.GLOBAL.CONFIG.SystemConnectionString, ConnectionString)
@@ -87,7 +106,7 @@ Namespace eBOOK.DataLayer
             Dim Names As New List(Of String) From {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField}
             Dim Parameters As New List(Of Object) From {Number, Number, Number, BookId, 0}
             For Each Field As CLS_FieldValues In Values
-                If Names.Contains(Field.FieldName, StringComparer.OrdinalIgnoreCase) Then Continue For
+                If Names.Contains(Field.FieldName, StringComparer.OrdinalIgnoreCase) OrElse IsFixedColumn(Field.FieldName, Table) Then Continue For
                 Names.Add(Field.FieldName)
                 Parameters.Add(Field.DatabaseValue())
             Next
@@ -108,16 +127,17 @@ Namespace eBOOK.DataLayer
         Public Function UpdateinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), Optional ByVal Details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional ByVal DocumentId As Long = 0, Optional ByVal ConnectionString As String = Nothing) As Integer
             Dim Conn As String = Connection(ConnectionString)
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = Conn}
+            Dim Table As String = Maestra.GetHeaderTableName(BookName)
             Dim Sets As New List(Of String)
             Dim Parameters As New List(Of Object) From {CInt(DocumentId)}
             For Each Field As CLS_FieldValues In Values
-                If Array.Exists(ReservedNames, Function(n) String.Equals(n, Field.FieldName, StringComparison.OrdinalIgnoreCase)) Then Continue For
+                If IsFixedColumn(Field.FieldName, Table) Then Continue For
                 Sets.Add(String.Format("[{0}] = @p{1}", Field.FieldName, Parameters.Count))
                 Parameters.Add(Field.DatabaseValue())
             Next
             Dim Changed As Integer = 0
             If Sets.Count > 0 Then
-                Changed = Execute(Conn, String.Format("UPDATE [{0}] SET {1} WHERE [{2}] = @p0", Maestra.GetHeaderTableName(BookName), String.Join(", ", Sets), DocumentNumberField), Parameters.ToArray())
+                Changed = Execute(Conn, String.Format("UPDATE [{0}] SET {1} WHERE [{2}] = @p0", Table, String.Join(", ", Sets), DocumentNumberField), Parameters.ToArray())
             End If
             If Details IsNot Nothing Then
                 Dim DetailTable As String = Maestra.GetDetailTableName(BookName)
@@ -139,7 +159,7 @@ Namespace eBOOK.DataLayer
                 Dim Names As New List(Of String) From {DocumentNumberField, LineNumberField, DocumentKeyField, BookIdField}
                 Dim Parameters As New List(Of Object) From {Number, Line, Number, BookId}
                 For Each Field As CLS_FieldValues In Detail
-                    If Names.Contains(Field.FieldName, StringComparer.OrdinalIgnoreCase) Then Continue For
+                    If Names.Contains(Field.FieldName, StringComparer.OrdinalIgnoreCase) OrElse IsFixedColumn(Field.FieldName, DetailTable) Then Continue For
                     Names.Add(Field.FieldName)
                     Parameters.Add(Field.DatabaseValue())
                 Next

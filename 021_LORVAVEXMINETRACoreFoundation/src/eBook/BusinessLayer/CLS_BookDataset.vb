@@ -143,7 +143,7 @@ Namespace eBook.BusinessLayer
         Private Shared Sub AddColumns(ByVal Row As DataRow, ByVal Values As Dictionary(Of String, Object))
             For Each Column As DataColumn In Row.Table.Columns
                 If Column.ColumnName = RowGuidColumn OrElse Column.ColumnName = ParentRowGuidColumn Then Continue For
-                If Array.Exists(ReservedNames, Function(n) String.Equals(n, Column.ColumnName, StringComparison.OrdinalIgnoreCase)) Then Continue For
+                If IsFixedColumn(Column.ColumnName, Row.Table.TableName) Then Continue For
                 Values(Column.ColumnName) = Row(Column)
             Next
         End Sub

@@ -105,7 +105,7 @@ Namespace eBook.BusinessLayer
         Private Shared Function FieldValues(ByVal Row As DataRow) As List(Of CLS_FieldValues)
             Dim Values As New List(Of CLS_FieldValues)
             For Each Column As DataColumn In Row.Table.Columns
-                If Array.Exists(ReservedNames, Function(n) String.Equals(n, Column.ColumnName, StringComparison.OrdinalIgnoreCase)) Then Continue For
+                If IsFixedColumn(Column.ColumnName, Row.Table.TableName) Then Continue For
                 Values.Add(New CLS_FieldValues(Column.ColumnName, Row(Column)))
             Next
             Return Values
