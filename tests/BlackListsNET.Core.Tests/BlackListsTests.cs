@@ -4,6 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
+using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.EntityObjects.Process;
@@ -102,6 +103,31 @@ namespace BlackListsNET.Core.Tests
             Assert.Single(opened);
             Assert.Equal("/listas/csv/", csv);
             Assert.Equal("/listas/xml/", xml);
+        }
+
+        /// <summary>The installer's books of one structure, as CHKBlackListsNET's base install creates them.</summary>
+        private sealed class Books : LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
+        {
+            public override string GetAssemblyName() { return "BlackListsNET"; }
+
+            public override List<LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure> GetDefaultBookStruct()
+            {
+                return new List<LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure> { new CLS_EstatusInvestigacionBAL().GetBookStructure(GetAssemblyName()) };
+            }
+        }
+
+        [Fact]
+        public void InvestigationStatuses_AreInstalledOnceAndListedByTheirBooksKey()
+        {
+            new Books().ExecuteAssemblyBookStructure();
+            var statuses = new CLS_EstatusInvestigacionBAL();
+
+            Assert.True(statuses.InstallDefaultValues());
+            Assert.False(statuses.InstallDefaultValues());
+            var list = statuses.ListaEstatusInvestigacion().Rows.Cast<System.Data.DataRow>().ToList();
+
+            Assert.Equal(new[] { "En estudio", "Legal", "Judicial", "En investigacion" }, list.Select(r => r["BK_Estatus_EstatusInvestigacion"].ToString()));
+            Assert.Equal(new[] { 1, 2, 3, 4 }, list.Select(r => Convert.ToInt32(r["Id"])));
         }
 
         [Fact]
