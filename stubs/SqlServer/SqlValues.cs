@@ -20,6 +20,7 @@ static class SqlValues
         bool b => b ? 1L : 0L,
         byte or short or int or long => System.Convert.ToInt64(v, Inv),
         float or double => System.Convert.ToDouble(v, Inv),
+        decimal d when d == decimal.Truncate(d) && d >= long.MinValue && d <= long.MaxValue => (long)d, // 1, not 1.0, in a text column
         decimal d => (double)d,
         DateTime dt => dt.ToString(DateFormat, Inv),
         TimeSpan ts => ts.ToString(@"hh\:mm\:ss", Inv),
