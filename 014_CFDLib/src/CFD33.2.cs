@@ -1861,7 +1861,7 @@ namespace CFDLib
                                     }
                                     xmlMemoryWriter.WriteEndElement();
                                 }
-                                // Each co-owner becomes its own child of one DatosEnajenanteCopSC
+                                // Each co-owner becomes its own child of one DatosEnajenantesCopSC
                                 // wrapper. Porcentaje always passes its test, because a formatted
                                 // decimal is never empty.
                                 if (notarios.DatosEnajenante.DatosEnajenanteCopSC != null && notarios.DatosEnajenante.DatosEnajenanteCopSC.Count > 0)

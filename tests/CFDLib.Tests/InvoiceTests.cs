@@ -107,6 +107,9 @@ namespace CFDLib.Tests
             string keyFile = csd.Import(out info);
             string xmlFile = Path.Combine(csd.Folder, "cfdi.xml");
             Comprobante comprobante = Comprobante33(DateTime.Now.AddMinutes(-1));
+            comprobante.CondicionesDePago = "CONTADO";
+            comprobante.TipoCambio = 1m;
+            comprobante.Complemento = new Complemento();
 
             CfdEntity cfd = new CFD33().GeneraFacturaEx(Certificado(info), new FoliosEntity { Serie = "A", NextFolio = 15 }, comprobante,
                 keyFile, xmlFile, new ConfiguracionEntity { SellarComprobante = true, CantidadDecimalesEnCFD = 2 }, true);
@@ -126,6 +129,18 @@ namespace CFDLib.Tests
             Assert.Equal("A", root.GetAttribute("Serie"));
             Assert.Equal("15", root.GetAttribute("Folio"));
             Assert.Equal("116.00", root.GetAttribute("Total"));
+            // cfdv33.xsd's names of the Comprobante attributes this invoice carries, and no others
+            List<string> written = new List<string>();
+            foreach (XmlAttribute attribute in root.Attributes)
+            {
+                if (attribute.Prefix != "xmlns" && attribute.NamespaceURI != "http://www.w3.org/2001/XMLSchema-instance")
+                    written.Add(attribute.Name);
+            }
+            written.Sort(StringComparer.Ordinal);
+            string[] schemaNames = { "Certificado", "CondicionesDePago", "Fecha", "Folio", "FormaPago", "LugarExpedicion", "MetodoPago", "Moneda",
+                "NoCertificado", "Sello", "Serie", "SubTotal", "TipoCambio", "TipoDeComprobante", "Total", "Version" };
+            Assert.Equal(schemaNames, written);
+            Assert.Equal("I", root.GetAttribute("TipoDeComprobante"));
             XmlNamespaceManager ns = new XmlNamespaceManager(xml.NameTable);
             ns.AddNamespace("cfdi", "http://www.sat.gob.mx/cfd/3");
             Assert.Equal("AAA010101AAA", ((XmlElement)root.SelectSingleNode("cfdi:Emisor", ns)).GetAttribute("Rfc"));
