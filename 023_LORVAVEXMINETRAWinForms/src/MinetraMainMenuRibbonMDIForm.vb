@@ -107,21 +107,7 @@ Public Class MinetraMainMenuRibbonMDIForm
     ''' BaseMenuOptions.
     ''' </summary>
     Protected Sub MinetraNewMDIChild(ByVal OptionKey As String, ByVal ParamArray Parameters() As String)
-        Dim dispatcherType As Type = Me.GetType().Assembly.GetTypes().FirstOrDefault(Function(t) GetType(BaseMenuOptions).IsAssignableFrom(t) AndAlso Not t.IsAbstract)
-        If dispatcherType Is Nothing Then
-            Throw New InvalidOperationException(String.Format("El programa no tiene opciones de menú para ejecutar {0}.", OptionKey))
-        End If
-
-        Dim menuOption As BaseMenuOptions
-        If dispatcherType.GetConstructor({GetType(String)}) IsNot Nothing Then
-            menuOption = CType(Activator.CreateInstance(dispatcherType, OptionKey), BaseMenuOptions)
-        Else
-            menuOption = CType(Activator.CreateInstance(dispatcherType), BaseMenuOptions)
-            menuOption.OptionKeys = OptionKey
-        End If
-        If Parameters IsNot Nothing Then menuOption.ParameterList.AddRange(Parameters)
-        menuOption.ParentForm = Me
-        menuOption.PerformOption()
+        BaseMenuOptions.Perform(Me.GetType().Assembly, OptionKey, Me, Parameters)
     End Sub
 
     ''' <summary>

@@ -2,13 +2,15 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Closes the modal windows (message boxes, dialogs) that a job opens while a test runs on the
-''' window thread, and keeps their texts so the test can read what the user would have seen.
+''' window thread, and keeps their texts and the names of their classes so the test can read what
+''' the user would have seen.
 ''' </summary>
 Public NotInheritable Class DialogCloser
     Implements IDisposable
 
     Private ReadOnly Ticker As New Windows.Forms.Timer() With {.Interval = 100}
     Public ReadOnly Texts As New List(Of String)
+    Public ReadOnly Windows As New List(Of String)
 
     Public Sub New()
         AddHandler Ticker.Tick, AddressOf CloseDialogs
@@ -20,6 +22,7 @@ Public NotInheritable Class DialogCloser
             ' Mono's message box paints its text itself; the text is in a field of the window.
             Dim TextField As FieldInfo = Dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Texts.Add(If(TextField IsNot Nothing, CStr(TextField.GetValue(Dialog)), Dialog.Text))
+            Windows.Add(Dialog.GetType().Name)
             Dialog.DialogResult = DialogResult.Cancel
             Dialog.Close()
         Next

@@ -38,6 +38,29 @@ Namespace Common
 
         Public MustOverride Sub PerformOption()
 
+        ''' <summary>
+        ''' Runs an option through the dispatcher of a program: the class of its assembly that
+        ''' inherits BaseMenuOptions, made with the option key and the parameters, the forms it opens
+        ''' owned by ParentForm.
+        ''' </summary>
+        Public Shared Sub Perform(ByVal Program As System.Reflection.Assembly, ByVal OptionKey As String, ByVal ParentForm As Form, ByVal ParamArray Parameters() As String)
+            Dim dispatcherType As Type = Program.GetTypes().FirstOrDefault(Function(t) GetType(BaseMenuOptions).IsAssignableFrom(t) AndAlso Not t.IsAbstract)
+            If dispatcherType Is Nothing Then
+                Throw New InvalidOperationException(String.Format("El programa no tiene opciones de menú para ejecutar {0}.", OptionKey))
+            End If
+
+            Dim menuOption As BaseMenuOptions
+            If dispatcherType.GetConstructor({GetType(String)}) IsNot Nothing Then
+                menuOption = CType(Activator.CreateInstance(dispatcherType, OptionKey), BaseMenuOptions)
+            Else
+                menuOption = CType(Activator.CreateInstance(dispatcherType), BaseMenuOptions)
+                menuOption.OptionKeys = OptionKey
+            End If
+            If Parameters IsNot Nothing Then menuOption.ParameterList.AddRange(Parameters)
+            menuOption.ParentForm = ParentForm
+            menuOption.PerformOption()
+        End Sub
+
     End Class
 
 End Namespace
