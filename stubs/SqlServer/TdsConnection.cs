@@ -99,7 +99,7 @@ sealed class TdsConnection : ISink
         string password = Encoding.Unicode.GetString(pw);
         string db = Field(68);
         if (string.IsNullOrEmpty(db)) db = "master";
-        if (string.IsNullOrEmpty(user) || user != _opt.User || password != _opt.Password)
+        if (string.IsNullOrEmpty(user) || !user.Equals(_opt.User, StringComparison.OrdinalIgnoreCase) || password != _opt.Password)
         {
             Error(new TSqlError(18456, $"Login failed for user '{user}'.", 14));
             DoneToken(DONE, DoneError, 0, 0);
