@@ -48,10 +48,13 @@ CREATE TABLE RelWebUsersGroup (
 )
 GO
 
--- One row per right of a subsystem (CLS_SISTEMA lists the subsystems from here).
+-- One row per right of a subsystem (CLS_SISTEMA lists the subsystems from here); CoreFoundation's
+-- ABCP CLS_Permission writes them with their description.
 CREATE TABLE tb_rights (
+    ID INT IDENTITY(1,1) PRIMARY KEY,
     SISTEMAID INT NOT NULL,
-    rightid INT NOT NULL
+    rightid INT NOT NULL,
+    DESPERMIT NVARCHAR(200) NULL
 )
 GO
 

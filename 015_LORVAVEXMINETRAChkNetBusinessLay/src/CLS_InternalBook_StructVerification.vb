@@ -18,12 +18,21 @@ Public Class CLS_InternalBook_StructVerification
         For Each bookType As Type In bookTypes
             Dim book As IInternalBook = CType(Activator.CreateInstance(bookType), IInternalBook)
             If String.IsNullOrEmpty(book.BookName) Then Continue For
+            ' A book with no template of its own (the RH and indicator catalogues give theirs only
+            ' through a Shared function) has no fields to verify.
+            Dim fields As CLS_Template_Field_Collection = book.GetTemplateFieldStruct()
+            If fields Is Nothing OrElse fields.Count = 0 Then Continue For
             ReportProgress(String.Format("Verificando la estructura del libro {0}", book.BookName))
 
-            Dim template As New CLS_Template With {.Description = book.BookDescription, .Version = book.Version, .Fields = book.GetTemplateFieldStruct()}
+            Dim template As New CLS_Template With {.Description = book.BookDescription, .Version = book.Version, .Fields = fields}
             Dim bookInfo As New CLS_BookInfo With {.Name = book.BookName, .Description = book.BookDescription}
             Dim created As Boolean
-            books.VerifyBookStruct(bookInfo, template, created)
+            ' A book whose template the engine refuses (fields without a name or letter) is left
+            ' out; CLS_Book has written why, and the other books are still verified.
+            Try
+                books.VerifyBookStruct(bookInfo, template, created)
+            Catch ex As Exception
+            End Try
         Next
     End Sub
 

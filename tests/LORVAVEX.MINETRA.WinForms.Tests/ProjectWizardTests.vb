@@ -57,4 +57,49 @@ Public Class ProjectWizardTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AcceptChecksTheProjectAndSavesTheConfigurationTheProgramReads()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "wizard-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim previous As String = Environment.CurrentDirectory
+        Try
+            Using server As New SqlServerStandIn()
+                Environment.CurrentDirectory = folder
+                Dim address As String = "127.0.0.1," & server.Port
+                Dim project As New CLS_ProjectInfo With {.Id = 1, .ProjectKey = "1", .ConfigurationName = "Demo", .EbookServer = address, .EbookDatabase = "System", .EbookUser = SqlServerStandIn.User, .EbookPassword = SqlServerStandIn.Password, .PasswordServer = address, .PasswordDatabase = "Pass", .PasswordUser = SqlServerStandIn.User, .PasswordPassword = SqlServerStandIn.Password, .EstuderServer = address, .EstuderDatabase = "Estuder", .EstuderUser = SqlServerStandIn.User, .EstuderPassword = SqlServerStandIn.Password}
+                Assert.True(New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project().SerializeProjects(New List(Of CLS_ProjectInfo) From {project}))
+                ' As Estuder does before it opens the wizard: its configuration file, still empty.
+                Dim programConfig As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Estuder", folder)
+                programConfig.Read()
+                LORVAVEX.EVRERA.[GLOBAL].CONFIG = programConfig
+
+                Using wizard As New LORVAVEX.MINETRA.WinForms.Chk_Net.Forms.ProjectWizardForm()
+                    wizard.Show()
+                    CType(Find(wizard, "AcceptButtonControl"), Button).PerformClick()
+                    Assert.Equal("Paso 14 de 14: Actualizando versión del producto", Find(wizard, "StatusLabel").Text)
+                    Assert.Equal(DialogResult.OK, wizard.DialogResult)
+                    wizard.Close()
+                End Using
+
+                Dim saved As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Estuder", folder)
+                saved.Read()
+                Assert.Equal("Demo", saved.ProjectName)
+                Assert.Equal(address, saved.Server)
+                Assert.Equal("Pass", saved.DbPass)
+
+                ' Steps 8 and 9 grant their systems' first right to every user, where the menus read it.
+                Dim admin As Integer = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin").ID
+                Dim systems As DataTable = LORVAVEX.EVRERA.Classes.CLS_SISTEMA.GetAllSistemas_()
+                Assert.Equal(2, systems.Rows.Count)
+                For Each system As DataRow In systems.Rows
+                    Assert.True(LORVAVEX.EVRERA.Classes.CLS_PERMISOS.GetPermisosByUserAndSystem_(CInt(system("SISTEMAID")), admin)(0))
+                Next
+            End Using
+        Finally
+            LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+            Environment.CurrentDirectory = previous
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class

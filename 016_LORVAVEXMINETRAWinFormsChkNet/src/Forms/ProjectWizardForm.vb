@@ -126,13 +126,13 @@ Namespace Forms
                 Dim projectBL As New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project()
                 If Not projectBL.VerifyConnectionToProjectDatabases(project) Then Throw New Exception(ProjectVerifyError)
 
+                ' The program that opened the wizard has put the configuration it reads in
+                ' GLOBAL.CONFIG (the check replaces it): the project's goes to that same file.
+                Dim current As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = LORVAVEX.EVRERA.[GLOBAL].CONFIG
                 Dim verification As New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project()
                 m_ProgressTable = verification.ProgressTable
                 verification.VerifyProjectDatabases(project)
 
-                ' The program that opened the wizard has put the configuration it reads in
-                ' GLOBAL.CONFIG: the project's goes to that same file.
-                Dim current As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = LORVAVEX.EVRERA.[GLOBAL].CONFIG
                 Dim config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = projectBL.GetConnectionStringsObject(project)
                 config.LoadXMLSchema()
                 config.ConfigFileName = If(current IsNot Nothing AndAlso Not String.IsNullOrEmpty(current.ConfigFileName), current.ConfigFileName, UpdateConfigFileName)
