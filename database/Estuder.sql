@@ -150,6 +150,14 @@ GO
 INSERT INTO [CONFIG99] ([UserName]) VALUES (N'')
 GO
 
+-- The installed Estuder version (CoreFoundation Estuder CLS_ProductInfo, one row), which the last step
+-- of the project check writes and the main window reads when the user switches project.
+CREATE TABLE [PRODUCT_INFO] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [EstuderVersion] NVARCHAR(50) NULL
+)
+GO
+
 
 -- ===== Book engine catalogue (CoreFoundation; branch schema) =====
 -- The ribbon of the main windows (Estuder.DataLayer.CLS_RibbonConfiguration, on the Estuder
