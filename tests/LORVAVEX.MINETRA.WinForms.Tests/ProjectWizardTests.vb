@@ -97,6 +97,7 @@ Public Class ProjectWizardTests
             End Using
         Finally
             LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+            LORVAVEX.EVRERA.[GLOBAL].gUsuario = Nothing
             Environment.CurrentDirectory = previous
             Directory.Delete(folder, True)
         End Try
