@@ -69,7 +69,8 @@ Public Class ProjectWizardTests
                 Dim project As New CLS_ProjectInfo With {.Id = 1, .ProjectKey = "1", .ConfigurationName = "Demo", .EbookServer = address, .EbookDatabase = "System", .EbookUser = SqlServerStandIn.User, .EbookPassword = SqlServerStandIn.Password, .PasswordServer = address, .PasswordDatabase = "Pass", .PasswordUser = SqlServerStandIn.User, .PasswordPassword = SqlServerStandIn.Password, .EstuderServer = address, .EstuderDatabase = "Estuder", .EstuderUser = SqlServerStandIn.User, .EstuderPassword = SqlServerStandIn.Password}
                 Assert.True(New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project().SerializeProjects(New List(Of CLS_ProjectInfo) From {project}))
                 ' As Estuder does before it opens the wizard: its configuration file, still empty.
-                Dim programConfig As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Estuder", folder)
+                ' (CLS_Config99 puts a "\" after the folder: without MONO_IOMAP the file stays inside it.)
+                Dim programConfig As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Estuder", folder & Path.DirectorySeparatorChar)
                 programConfig.Read()
                 LORVAVEX.EVRERA.[GLOBAL].CONFIG = programConfig
 
@@ -81,7 +82,7 @@ Public Class ProjectWizardTests
                     wizard.Close()
                 End Using
 
-                Dim saved As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Estuder", folder)
+                Dim saved As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Estuder", folder & Path.DirectorySeparatorChar)
                 saved.Read()
                 Assert.Equal("Demo", saved.ProjectName)
                 Assert.Equal(address, saved.Server)
