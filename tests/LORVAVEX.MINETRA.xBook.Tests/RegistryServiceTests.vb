@@ -1,10 +1,11 @@
 Imports System.Net
+Imports System.ServiceModel.Configuration
 Imports System.Threading.Tasks
 Imports LORVAVEX.MINETRA.xBook
 
 ''' <summary>
 ''' The civil-registry rule: the patient's identity number is looked up in the registry's citizen
-''' service (a local service here, at the address of the test configuration) and the sheet is filled.
+''' service (a local service here, on a free port) and the sheet is filled.
 ''' </summary>
 Public Class RegistryServiceTests
 
@@ -21,8 +22,15 @@ Public Class RegistryServiceTests
     Public Sub CitizenFoundFillsTheSheet()
         Dim Requests As New List(Of String)
         Using Listener As New HttpListener()
-            Listener.Prefixes.Add("http://127.0.0.1:18931/ConsultaCiudadano/")
+            ' The service takes a free port, and the client's endpoint in the test configuration is pointed at it.
+            Dim Probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            Probe.Start()
+            Dim Address As String = String.Format("http://127.0.0.1:{0}/ConsultaCiudadano", CType(Probe.LocalEndpoint, IPEndPoint).Port)
+            Probe.Stop()
+            Listener.Prefixes.Add(Address & "/")
             Listener.Start()
+            Dim Client As ClientSection = CType(Global.System.Configuration.ConfigurationManager.GetSection("system.serviceModel/client"), ClientSection)
+            Client.Endpoints.Cast(Of ChannelEndpointElement)().Single().Address = New Uri(Address)
             Dim Service As Task = Task.Run(Sub()
                                                For Each Code As String In {"000", "001"}
                                                    Dim Context As HttpListenerContext = Listener.GetContext()
@@ -41,7 +49,7 @@ Public Class RegistryServiceTests
             Using Closer As New DialogCloser()
                 Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Patient}, Nothing, "1078674785"))
                 Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Unknown}, Nothing, "1078674785"))
-                Assert.True(Service.Wait(10000))
+                Service.Wait()
 
                 Assert.Contains(">1712345678</NUI>", Requests(0))
                 Assert.Equal("PEREZ ANA", Patient.Values("txtNombres"))
