@@ -161,4 +161,49 @@ namespace BlackListsNET.Core.Tests
             Assert.Equal(new object[] { 0, 0 }, none.ToArray());
         }
     }
+
+    /// <summary>
+    /// The button steps of the installer (Menu\BlackListsNET\ComputeBlackListsNET), on a project database of its
+    /// own that holds the installer's books and the built-in process book (iProcess) that the project wizard's
+    /// book verification makes.
+    /// </summary>
+    public class InstallerTests : IClassFixture<ProgramDatabase>
+    {
+        private sealed class Books : LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
+        {
+            public override string GetAssemblyName() { return CHKBlackListsNET.m_AssemblyName; }
+
+            public override List<LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure> GetDefaultBookStruct()
+            {
+                return new CHKBlackListsNET().GetDefaultBookStruct();
+            }
+        }
+
+        private readonly LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button processes = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button();
+
+        public InstallerTests(ProgramDatabase db)
+        {
+            bool created = false;
+            new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(
+                new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo { Name = processes.BookName, Description = processes.BookDescription },
+                new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template { Description = processes.BookDescription, Version = processes.Version, Fields = processes.GetTemplateFieldStruct() }, ref created);
+            new Books().ExecuteAssemblyBookStructure();
+        }
+
+        [Fact]
+        public void VerificationAndVoucherButtons_AreSavedWithTheirIcons()
+        {
+            int integrator = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL().GetOrCreateDefaultIntegrador().Id;
+            const int subset = 7;
+
+            Assert.True(new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verification.CLS_VerificationBAL().addButonIntegrador(integrator));
+            Assert.True(new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobantes.ComprobantesBAL().AddBotonesVisualesToSubsetFacturas(subset, CLS_Enums_Info.InvoicesModule.AuditaNET));
+
+            var verification = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { IdConfiguracion = integrator, Prompt = "eBookLN" }).Single();
+            Assert.NotEmpty(processes.DownloadIconImageFile(verification.Id));
+            var vouchers = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { IdConfiguracion = subset, ProgramName = "RelacionB" }).OrderBy(b => b.Order).ToList();
+            Assert.Equal(new[] { "VERXML", "DESCXML", "VERPDF", "DESCPDF" }, vouchers.Select(b => b.Prompt));
+            Assert.All(vouchers, b => Assert.True(System.IO.File.Exists(b.IconPath)));
+        }
+    }
 }

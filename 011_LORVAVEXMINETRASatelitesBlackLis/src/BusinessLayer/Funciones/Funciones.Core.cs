@@ -432,7 +432,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
             try
             {
 
-                string _Path = Path.Combine(Application.StartupPath, @"Resources\Icons");
+                // Joined with the system's separator: Save hands the path to GDI+, which MONO_IOMAP does not map.
+                string _Path = Path.Combine(Application.StartupPath, "Resources", "Icons");
                 DateTime dt = DateTime.Now;
                 // The name changes once per minute, so two calls for the same report within a
                 // minute write the same file.
@@ -443,10 +444,18 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
 
                 Bitmap icono = null;
 
-                // Case labels require the eReportes members to be string constants. Any other
-                // btnIcon leaves icono null, so Save throws and the error is rethrown.
+                // Case labels require the eReportes members to be string constants. The installer's
+                // buttons ask for their .ico names (blank placeholders). Any other btnIcon leaves
+                // icono null, so Save throws and the error is rethrown.
                 switch (btnIcon)
                 {
+                    case "IEBook.ico":
+                    case "KEYBOARD.ico":
+                    case "STORAGE.ico":
+                    case "SHARP.ico":
+                    case "HARMONY.ico":
+                        icono = new Bitmap(16, 16);
+                        break;
                     case eReportes.R_Sistema_Resumen:
                         icono = global::LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones.Iconos.SistemaResumen();
                         break;
