@@ -678,3 +678,16 @@ CREATE TABLE [Books] (
     [LastUpdated] DATETIME NULL
 )
 GO
+
+-- BlackListsNET's A69 consultation table (CLS_Articulo69DAL, which names it BLST_A69_Consulta): the
+-- concatenated supplier and client columns whose width and collation its installer changes
+-- (AlaterBook69).
+CREATE TABLE [BLST_A69_Consulta] (
+    [PROVCONCAT] VARCHAR(2000) NULL,
+    [PROVRAZONSOC] VARCHAR(2000) NULL,
+    [SUPPRAZONSOC] VARCHAR(2000) NULL,
+    [SUPPCONCAT] VARCHAR(2000) NULL,
+    [SUPPDIV] VARCHAR(2000) NULL,
+    [SUPPRAZONSOCXML] VARCHAR(2000) NULL
+)
+GO

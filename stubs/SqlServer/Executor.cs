@@ -1,6 +1,7 @@
 // Stand-in for SQL Server: runs parsed T-SQL statements. Control flow, variables and stored
 // procedures are run here; every query is rewritten for SQLite and run there, with the variables
-// bound as SQLite parameters, and its rows are typed from the columns' declared types.
+// bound as SQLite parameters, and its rows are typed from the columns' declared types. ALTER TABLE
+// ... ALTER COLUMN only checks that the column exists.
 using System.Globalization;
 using Microsoft.Data.Sqlite;
 
@@ -316,6 +317,16 @@ sealed class Executor
             var drop = new List<Tok> { new(TK.Word, "DROP"), new(TK.Word, "VIEW"), t[2] };
             Query(drop, vars, "DROP");
             t = new List<Tok> { new(TK.Word, "CREATE") }.Concat(t.Skip(1)).ToList();
+        }
+        int alter = first.Is("ALTER") && second.Is("TABLE") ? t.FindIndex(3, x => x.Is("ALTER")) : -1;
+        if (alter > 0 && alter + 2 < t.Count && t[alter + 1].Is("COLUMN"))
+        {
+            // ALTER COLUMN c <type> [COLLATE x] [NULL | NOT NULL]: SQLite's columns take any length and the
+            // collation is chosen per comparison, so the column stays as it was created; it must exist.
+            var column = new List<Tok> { new(TK.Word, "SELECT"), t[alter + 2], new(TK.Word, "FROM") }.Concat(t.GetRange(2, alter - 2));
+            using var check = Command(column.Append(new Tok(TK.Word, "WHERE")).Append(new Tok(TK.Num, "0")).ToList(), vars);
+            check.ExecuteNonQuery();
+            return;
         }
         if (first.Is("CREATE") && (t.Any(x => x.Is("INDEX"))))
             t = t.Where(x => !x.Is("CLUSTERED") && !x.Is("NONCLUSTERED")).ToList();

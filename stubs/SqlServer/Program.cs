@@ -7,7 +7,6 @@
 // made by running the script (batches separated by GO lines).
 using System.Net;
 using System.Net.Sockets;
-using System.Text.RegularExpressions;
 
 namespace SqlServerStandIn;
 
@@ -56,7 +55,7 @@ static class Program
             using var s = new Session(opt, db);
             var sink = new ConsoleSink();
             var ex = new Executor(s, sink);
-            foreach (var batch in Regex.Split(File.ReadAllText(f), @"^\s*GO\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase))
+            foreach (var batch in TSqlParser.Batches(File.ReadAllText(f)))
             {
                 if (string.IsNullOrWhiteSpace(batch)) continue;
                 try { ex.RunBatch(batch); }

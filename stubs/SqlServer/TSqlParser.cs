@@ -1,5 +1,5 @@
-// Stand-in for SQL Server: splits a T-SQL batch into statements (T-SQL needs no ';' between them)
-// and reads the control statements that SQLite has no equivalent for: IF/ELSE, WHILE, BEGIN/END,
+// Stand-in for SQL Server: splits a script into batches at its GO lines, a T-SQL batch into
+// statements (T-SQL needs no ';' between them), and reads the control statements that SQLite has no equivalent for: IF/ELSE, WHILE, BEGIN/END,
 // BEGIN TRY/CATCH, DECLARE, SET @v, SELECT @v = ..., RETURN, EXEC, PRINT, RAISERROR and
 // CREATE PROCEDURE. Everything else stays a statement for SQLite.
 namespace SqlServerStandIn;
@@ -35,6 +35,10 @@ static class TSqlParser
         "PRINT", "RAISERROR", "THROW", "CREATE", "DROP", "ALTER", "TRUNCATE", "USE", "COMMIT", "ROLLBACK", "MERGE",
         "BREAK", "CONTINUE", "WITH", "END", "ELSE",
     };
+
+    /// <summary>The batches of a script: a line holding only GO (any case) ends one, as client tools split scripts.</summary>
+    public static string[] Batches(string script) =>
+        System.Text.RegularExpressions.Regex.Split(script, @"^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline | System.Text.RegularExpressions.RegexOptions.IgnoreCase);
 
     public static List<Stmt> Parse(string src)
     {

@@ -146,7 +146,7 @@ sealed class TdsConnection : ISink
             switch (type)
             {
                 case TdsStream.SqlBatch:
-                    ex.RunBatch(r.Unicode((data.Length - r.Pos) / 2));
+                    foreach (var batch in TSqlParser.Batches(r.Unicode((data.Length - r.Pos) / 2))) ex.RunBatch(batch);
                     DoneToken(DONE, 0, 0, 0);
                     break;
                 case TdsStream.Rpc:

@@ -163,47 +163,41 @@ namespace BlackListsNET.Core.Tests
     }
 
     /// <summary>
-    /// The button steps of the installer (Menu\BlackListsNET\ComputeBlackListsNET), on a project database of its
-    /// own that holds the installer's books and the built-in process book (iProcess) that the project wizard's
-    /// book verification makes.
+    /// The installer (Menu\BlackListsNET\ComputeBlackListsNET) on a new project, after the project check that a new
+    /// installation runs first (it makes the built-in books, such as the process book iProcess, that the buttons need).
     /// </summary>
-    public class InstallerTests : IClassFixture<ProgramDatabase>
+    public class InstallerTests
     {
-        private sealed class Books : LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
-        {
-            public override string GetAssemblyName() { return CHKBlackListsNET.m_AssemblyName; }
-
-            public override List<LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure> GetDefaultBookStruct()
-            {
-                return new CHKBlackListsNET().GetDefaultBookStruct();
-            }
-        }
-
-        private readonly LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button processes = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button();
-
-        public InstallerTests(ProgramDatabase db)
-        {
-            bool created = false;
-            new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(
-                new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo { Name = processes.BookName, Description = processes.BookDescription },
-                new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template { Description = processes.BookDescription, Version = processes.Version, Fields = processes.GetTemplateFieldStruct() }, ref created);
-            new Books().ExecuteAssemblyBookStructure();
-        }
-
         [Fact]
-        public void VerificationAndVoucherButtons_AreSavedWithTheirIcons()
+        public void Install_AfterTheProjectCheck_LeavesTheVerificationAndVoucherButtons()
         {
-            int integrator = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL().GetOrCreateDefaultIntegrador().Id;
-            const int subset = 7;
+            using (var server = new SqlServerStandIn())
+            {
+                try
+                {
+                    string address = "127.0.0.1," + server.Port;
+                    var project = new LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo { Id = 1, ProjectKey = "1", ConfigurationName = "Demo", EbookServer = address, EbookDatabase = "System", EbookUser = "sa", EbookPassword = "StandIn#1", PasswordServer = address, PasswordDatabase = "Pass", PasswordUser = "sa", PasswordPassword = "StandIn#1", EstuderServer = address, EstuderDatabase = "Estuder", EstuderUser = "sa", EstuderPassword = "StandIn#1" };
+                    Assert.True(new LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project().VerifyProjectDatabases(project));
+                    LORVAVEX.EVRERA.GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin");
+                    // AuditaNET's payments report, as that satellite's installer leaves it: the voucher buttons go on its subset.
+                    new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL().Save(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo { Name = "RPT_AUDASIENTOSCTAPAGOAUDITANET_LN", SQLStatement = "SELECT 1 AS ID" }, null);
 
-            Assert.True(new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verification.CLS_VerificationBAL().addButonIntegrador(integrator));
-            Assert.True(new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobantes.ComprobantesBAL().AddBotonesVisualesToSubsetFacturas(subset, CLS_Enums_Info.InvoicesModule.AuditaNET));
+                    Assert.NotEqual(0, new CHKBlackListsNET().ExecuteAssemblyBookStructure());
 
-            var verification = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { IdConfiguracion = integrator, Prompt = "eBookLN" }).Single();
-            Assert.NotEmpty(processes.DownloadIconImageFile(verification.Id));
-            var vouchers = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { IdConfiguracion = subset, ProgramName = "RelacionB" }).OrderBy(b => b.Order).ToList();
-            Assert.Equal(new[] { "VERXML", "DESCXML", "VERPDF", "DESCPDF" }, vouchers.Select(b => b.Prompt));
-            Assert.All(vouchers, b => Assert.True(System.IO.File.Exists(b.IconPath)));
+                    var processes = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button();
+                    int integrator = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL().GetOrCreateDefaultIntegrador().Id;
+                    var verification = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { IdConfiguracion = integrator, Prompt = "eBookLN" }).Single();
+                    Assert.NotEmpty(processes.DownloadIconImageFile(verification.Id));
+                    var vouchers = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { ProgramName = "RelacionB" }).OrderBy(b => b.Order).ToList();
+                    Assert.Equal(new[] { "VERXML", "DESCXML", "VERPDF", "DESCPDF" }, vouchers.Select(b => b.Prompt));
+                    Assert.All(vouchers, b => Assert.True(System.IO.File.Exists(b.IconPath)));
+                }
+                finally
+                {
+                    LORVAVEX.EVRERA.GLOBAL.CONFIG = null;
+                    LORVAVEX.EVRERA.GLOBAL.gUsuario = null;
+                }
+            }
         }
     }
 }

@@ -137,7 +137,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
             if (FromCHK)
             {
-                strsp1A69B = ProcedureInsertBookA69B();
+                strsp1A69B = MyProject.Resources.A69B_SP;
             }
             else
             {

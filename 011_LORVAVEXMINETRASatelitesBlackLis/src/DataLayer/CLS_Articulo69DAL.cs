@@ -592,7 +592,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
             String Query = String.Empty;
 
-            Query = ProcedureInsertBookA69();
+            // FromCHK selects the _CHECK variant of the script.
+            Query = (FromCHK ? ProcedureInsertBookA69_CHECK() : ProcedureInsertBookA69());
 
             // Bracketed placeholders are swapped for the resolved table names, and [GLOBAL] is
             // replaced by the literal word GLOBAL.
@@ -612,6 +613,19 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 Query = Query.Replace("IF NOT EXISTS ", "IF EXISTS ");
 
             SqlHelper.ExecuteNonQuery(Query, ConnectionString);
+        }
+
+        /// <summary>
+        /// The installer's variant, which the first commit does not hold. The procedures' bodies read the
+        /// invoice sources (FacturasXML_A69.xml) that the list download brings into the settings' XML folder,
+        /// and the settings are written after this step: the install makes the general grid's procedure with
+        /// the parameters LoadGridGeneralA69 passes and an empty body, and the download's script writes it. It
+        /// leaves out uFillGridListaNegraIndividual_A69_Prov, whose presence tells that the download's script has run.
+        /// </summary>
+        public string ProcedureInsertBookA69_CHECK()
+        {
+            return "IF NOT EXISTS (SELECT * FROM SYS.PROCEDURES WHERE NAME = 'uFillGridListaRoja_A69')" + Environment.NewLine
+                + "    EXEC('CREATE PROCEDURE [dbo].[uFillGridListaRoja_A69] (@BandVerificar INT, @Origen INT) AS BEGIN SET NOCOUNT ON END')";
         }
 
         public string ProcedureInsertBookA69()
