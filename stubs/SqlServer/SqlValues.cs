@@ -106,7 +106,9 @@ static class SqlValues
             {
                 double d = v is string sd ? double.Parse(sd.Trim(), NumberStyles.Float, Inv) : System.Convert.ToDouble(v, Inv);
                 int sc = baseType.EndsWith("MONEY") ? 4 : scale ?? 0;
-                return Math.Round(d, sc, MidpointRounding.AwayFromZero);
+                d = Math.Round(d, sc, MidpointRounding.AwayFromZero);
+                // a whole number (DECIMAL(p, 0), as SqlClient declares a whole decimal parameter) is an integer: 1, not 1.0, in a text column
+                return sc == 0 && Math.Abs(d) < 9e18 ? (object)(long)d : d;
             }
             case "FLOAT": case "REAL":
                 return v is string sf ? double.Parse(sf.Trim(), NumberStyles.Float, Inv) : System.Convert.ToDouble(v, Inv);

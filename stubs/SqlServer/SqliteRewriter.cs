@@ -372,9 +372,10 @@ sealed class SqliteRewriter
                 }
                 case "COL_LENGTH":
                 {
-                    // the column's declared length (0 for types without one), NULL when the table has no such column
+                    // the column's declared length (0 for types without one), NULL when the table has no such column;
+                    // the table's id, not a procedure's of another schema with the same name
                     var args = Split(t, i + 2, close);
-                    o.AddRange(TSqlLexer.Lex("(SELECT length FROM syscolumns WHERE id = (SELECT id FROM sysobjects WHERE name = tsql_objname("));
+                    o.AddRange(TSqlLexer.Lex("(SELECT length FROM syscolumns WHERE id = (SELECT id FROM sysobjects WHERE xtype IN ('U', 'V') AND name = tsql_objname("));
                     o.AddRange(Functions(args[0]));
                     o.AddRange(TSqlLexer.Lex(")) AND name COLLATE NOCASE = "));
                     o.AddRange(Functions(args[1]));

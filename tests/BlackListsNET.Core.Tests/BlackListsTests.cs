@@ -183,6 +183,8 @@ namespace BlackListsNET.Core.Tests
                     new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL().Save(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo { Name = "RPT_AUDASIENTOSCTAPAGOAUDITANET_LN", SQLStatement = "SELECT 1 AS ID" }, null);
 
                     Assert.NotEqual(0, new CHKBlackListsNET().ExecuteAssemblyBookStructure());
+                    // Run again, as an update does: over the tables, procedures and settings the first run left.
+                    new CHKBlackListsNET().ExecuteAssemblyBookStructure();
 
                     var processes = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button();
                     int integrator = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL().GetOrCreateDefaultIntegrador().Id;
