@@ -1,6 +1,6 @@
 Imports System.Net
 Imports System.ServiceModel.Configuration
-Imports System.Threading.Tasks
+Imports System.Threading
 Imports LORVAVEX.MINETRA.xBook
 
 ''' <summary>
@@ -31,7 +31,10 @@ Public Class RegistryServiceTests
             Listener.Start()
             Dim Client As ClientSection = CType(Global.System.Configuration.ConfigurationManager.GetSection("system.serviceModel/client"), ClientSection)
             Client.Endpoints.Cast(Of ChannelEndpointElement)().Single().Address = New Uri(Address)
-            Dim Service As Task = Task.Run(Sub()
+            ' Mono's thread pool adds no thread while the machine is busy, and the service's and the client's I/O
+            ' each wait on one (the call timed out under load): the service answers on a thread of its own.
+            ThreadPool.SetMinThreads(16, 16)
+            Dim Service As New Thread(Sub()
                                                For Each Code As String In {"000", "001"}
                                                    Dim Context As HttpListenerContext = Listener.GetContext()
                                                    Using Reader As New StreamReader(Context.Request.InputStream)
@@ -42,14 +45,15 @@ Public Class RegistryServiceTests
                                                    Context.Response.OutputStream.Write(Body, 0, Body.Length)
                                                    Context.Response.Close()
                                                Next
-                                           End Sub)
+                                           End Sub) With {.IsBackground = True}
+            Service.Start()
             Dim Patient As New Record(), Unknown As New Record()
             Patient.SetValue("txtIDAsegurado", " 1712345678 ")
 
             Using Closer As New DialogCloser()
                 Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Patient}, Nothing, "1078674785"))
                 Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Unknown}, Nothing, "1078674785"))
-                Service.Wait()
+                Service.Join()
 
                 Assert.Contains(">1712345678</NUI>", Requests(0))
                 Assert.Equal("PEREZ ANA", Patient.Values("txtNombres"))
