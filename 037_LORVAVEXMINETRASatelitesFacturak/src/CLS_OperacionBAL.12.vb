@@ -178,23 +178,6 @@ Partial Public Class CLS_OperacionBAL
 		End Try
 	End Function
 
-	Public Function SaveOperacion(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionInfo As CLS_OperacionInfo) As Integer
-		Try
-			m_OperacionDAO = New CLS_OperacionDAO
-			Dim result As Integer
-			' This is an insert or update keyed on series and folio. The existence check also
-			' writes the existing Id into OperacionInfo, so the update targets that row.
-			If Not (ExisteOperacionBySerieFolio(SerieInfo, OperacionInfo)) Then
-				result = m_OperacionDAO.InsertOperacion(SerieInfo, OperacionInfo)
-			Else
-				result = m_OperacionDAO.UpdateOperacion(SerieInfo, OperacionInfo)
-			End If
-			Return result
-		Catch ex As Exception
-			Throw ex
-		End Try
-	End Function
-
 	''' <summary>
 	''' This validates, in order, the type, series, approval data, folio range, certificate,
 	''' license, details and company before signing. Any failure throws before anything is saved.

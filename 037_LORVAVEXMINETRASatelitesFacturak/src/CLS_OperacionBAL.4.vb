@@ -11,50 +11,6 @@ Imports LORVAVEX.MINETRA.CoreFoundation.CryptoManager.CryptoSettings
 
 Partial Public Class CLS_OperacionBAL
 
-    Public Function FindProjectSinfGuardata(Proyecto As String) As String
-
-        Dim mConnString As String = Nothing
-        Try
-            Dim productManager As New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project
-            Dim products = productManager.DeserializeProjects()
-
-            If products IsNot Nothing AndAlso products.Count > 0 Then
-                Select Case Proyecto
-                    ' Sinf returns only the database name. Guardata returns a full connection
-                    ' string built from server, user and password.
-                    Case "Sinf"
-                        ' The loop does not stop on a match, so if several entries share the id,
-                        ' the last one wins.
-                        For Each info As LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo In products
-                            ' An id of 0 means no linked project is set, so the current project's
-                            ' own entry is used.
-                            If MOD_General.gGeneralConfig.IdSINFProject = 0 Then
-                                If info.Id = CONFIG.ProjectCode Then mConnString = info.EbookDatabase
-                            Else
-                                If info.Id = MOD_General.gGeneralConfig.IdSINFProject Then mConnString = info.EbookDatabase
-                            End If
-                        Next
-                    Case "Guardata"
-                        For Each info As LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo In products
-                            If MOD_General.gGeneralConfig.IdGuardataProject = 0 Then
-                                If info.Id = CONFIG.ProjectCode Then mConnString = SqlHelper.BuildSQLConnectionString(info.EbookServer, info.EbookUser, info.EbookPassword, info.EbookDatabase)
-                            Else
-                                If info.Id = MOD_General.gGeneralConfig.IdGuardataProject Then mConnString = SqlHelper.BuildSQLConnectionString(info.EbookServer, info.EbookUser, info.EbookPassword, info.EbookDatabase)
-                            End If
-                        Next
-                End Select
-            End If
-
-        Catch ex As Exception
-            ' On any failure, returns whatever was found before it, or Nothing.
-            Return mConnString
-
-        End Try
-
-        Return mConnString
-
-    End Function
-
     ''' <summary>
     ''' Issuers not listed leave NextFolio unchanged.
     ''' </summary>
