@@ -203,7 +203,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim ds As CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim HeaderTableName As String = ds.GetHeaderTableName(enumCodigosFacturak.Header.Comprobante)
             Dim DetailTable As String = ds.GetHeaderTableName(enumCodigosFacturak.Header.Detalles)
-            Dim BookRecepcionPagos As String = ds.GetHeaderTableName(DataLayer.Complementos.CLS_RecepcionPagosDAO.BookName2)
+            Dim BookRecepcionPagos As String = ds.GetHeaderTableName(CLS_RecepcionPagosDAO.BookName2)
 
 
             If Not String.IsNullOrEmpty(HeaderTableName) Then
@@ -334,7 +334,7 @@ Partial Public Class CLS_ComprobanteDAO
         Dim ds As CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
         Dim HeaderTableName As String = ds.GetHeaderTableName(enumCodigosFacturak.Header.Comprobante)
         Dim DetailTable As String = ds.GetHeaderTableName(enumCodigosFacturak.Header.Detalles)
-        Dim Buq_DetailBookName As String = ds.GetHeaderTableName(DataLayer.Complementos.CLS_RecepcionPagosDAO.BookName)
+        Dim Buq_DetailBookName As String = ds.GetHeaderTableName(CLS_RecepcionPagosDAO.BookName)
         ' The next AppendLine lands right after "with(nolock)" with no space. The closing
         ' parenthesis keeps the tokens apart, so anything added to the end of this first line must
         ' keep a delimiter.
@@ -362,7 +362,7 @@ Partial Public Class CLS_ComprobanteDAO
         Dim ds As CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
         Dim HeaderTableName As String = ds.GetHeaderTableName(enumCodigosFacturak.Header.Comprobante)
         Dim DetailTable As String = ds.GetHeaderTableName(enumCodigosFacturak.Header.Detalles)
-        Dim Buq_DetailBookName As String = ds.GetHeaderTableName(DataLayer.Complementos.CLS_RecepcionPagosDAO.BookName)
+        Dim Buq_DetailBookName As String = ds.GetHeaderTableName(CLS_RecepcionPagosDAO.BookName)
         Dim AyudaDitalizador As String = ds.GetHeaderTableName(enumCodigosFacturak.Ayudas.Ayuda_Digitalizador)
 
         Dim str As StringBuilder = New StringBuilder($"selecT id,serie,folio, uuid ,'{HeaderTableName}' as BookName,ISNULL(hc.transact,'')  as transact,rfccliente,@@servername as SERVERNAME , DB_NAME() as BASEDATOS,fecha_timbrado from {HeaderTableName} hc with(nolock)")

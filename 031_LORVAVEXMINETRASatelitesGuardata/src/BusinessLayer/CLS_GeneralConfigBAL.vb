@@ -1,9 +1,9 @@
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Data
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 Imports LORVAVEX.EVRERA.DataAccess
 
-Namespace BusinessLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 ''' <summary>
 ''' Business layer for the general-configuration record of the XML invoice import: folders, tax
 ''' accounts, date type and automatic import switches. m_Version is the template version given to
@@ -92,10 +92,10 @@ Public Class CLS_GeneralConfigBAL
     ''' Builds a fresh record from default values, creates the import folders and saves it. Any
     ''' stored record is not used as a starting point.
     ''' </summary>
-    Public Function FillDefaulDataBase() As EntityObjects.CLS_GeneralConfigInfo
+    Public Function FillDefaulDataBase() As Facturak.Entity.CLS_GeneralConfigInfo
         Try
-            Dim m_GeneralConfig As EntityObjects.CLS_GeneralConfigInfo = m_GeneralConfigBAL.GetEntityObjects()
-            m_GeneralConfig = New EntityObjects.CLS_GeneralConfigInfo
+            Dim m_GeneralConfig As Facturak.Entity.CLS_GeneralConfigInfo = m_GeneralConfigBAL.GetEntityObjects()
+            m_GeneralConfig = New Facturak.Entity.CLS_GeneralConfigInfo
             ' All three folders sit under TempDirectory. For example, with TempDirectory C:\Temp
             ' the error folder is C:\Temp\Importacion de xml\Errores.
             Dim ImportErrorPath As String = System.IO.Path.Combine(MOD_General.gSystemConfig.TempDirectory, "Importacion de xml", "Errores")

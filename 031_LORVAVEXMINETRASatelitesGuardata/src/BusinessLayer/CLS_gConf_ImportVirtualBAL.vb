@@ -1,6 +1,6 @@
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 
-Namespace BusinessLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 
     ''' <summary>
     ''' Business-layer wrapper over the gConf_ImportVirtual data layer. BookName and TemplateVersion
@@ -35,7 +35,7 @@ Namespace BusinessLayer
         ''' A failure is written to the console, then rethrown as a new exception that carries only
         ''' the prefixed message. Callers do not see the original exception type.
         ''' </summary>
-        Public Function GetEntityObject(ByVal Id As Integer) As EntityObjects.CLS_gConf_ImportVirtualInfo
+        Public Function GetEntityObject(ByVal Id As Integer) As Facturak.Entity.CLS_gConf_ImportVirtualInfo
             Try
                 Return gConf_ImportVirtualDAL.GetEntityObject(Id)
             Catch ex As System.Exception
@@ -51,7 +51,7 @@ Namespace BusinessLayer
         ''' Id updates that record and returns the same Id. A Nothing argument throws, and that
         ''' error is rethrown with the same prefix as any other failure.
         ''' </summary>
-        Public Function Save(ByVal gConf_ImportVirtualInfo As EntityObjects.CLS_gConf_ImportVirtualInfo) As Integer
+        Public Function Save(ByVal gConf_ImportVirtualInfo As Facturak.Entity.CLS_gConf_ImportVirtualInfo) As Integer
             Dim result As Integer = 0
             Try
                 If Not gConf_ImportVirtualInfo Is Nothing Then
@@ -92,13 +92,13 @@ Namespace BusinessLayer
         Public Function GetEntityObjectDETTable(ByVal Id As Integer) As DataTable
             Return gConf_ImportVirtualDAL.GetEntityObjectDETTable(Id)
         End Function
-        Public Function GetEntityObjectDET(ByVal Row As DataRow) As EntityObjects.CLS_gConf_ImportVirtualDETInfo
+        Public Function GetEntityObjectDET(ByVal Row As DataRow) As Facturak.Entity.CLS_gConf_ImportVirtualDETInfo
             Return gConf_ImportVirtualDAL.GetEntityObjectDET(Row)
         End Function
         Public Function DeleteDET(ByVal Id As Integer, ByVal IdDET As Integer) As Integer
             Return gConf_ImportVirtualDAL.DeleteDET(Id, IdDET)
         End Function
-        Public Function GetEntityObjectDET(ByVal Id As Integer, ByVal CampoOrigen As String) As EntityObjects.CLS_gConf_ImportVirtualDETInfo
+        Public Function GetEntityObjectDET(ByVal Id As Integer, ByVal CampoOrigen As String) As Facturak.Entity.CLS_gConf_ImportVirtualDETInfo
             Return gConf_ImportVirtualDAL.GetEntityObjectDET(Id, CampoOrigen)
         End Function
 

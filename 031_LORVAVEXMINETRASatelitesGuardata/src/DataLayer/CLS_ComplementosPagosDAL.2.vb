@@ -1,13 +1,13 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 
     Partial Public Class CLS_ComplementosPagosDAL
-        Inherits CLS_BaseDataObject
+        Inherits Facturak.CLS_BaseDataObject
 
         ''' <summary>
         ''' Target book for payments from received invoices, used only by Insert2.
@@ -30,13 +30,13 @@ Namespace DataLayer
                 Impuesto.Id = CType(row("NUM_DOC"), Integer)
                 Impuesto.TotalImpuestosRetenidos = CStr(row("TotalImpuestosRetenidos"))
                 Impuesto.TotalImpuestosTrasladados = CStr(row("TotalImpuestosTrasladados"))
-                Impuesto.Retenciones = New System.Collections.Generic.List(Of LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Retencion)
+                Impuesto.Retenciones = New System.Collections.Generic.List(Of Facturak.Entity.CLS_Retencion)
                 ' Child rows point back to this header through OperacionId, so the header's
                 ' NUM_DOC is passed as the operation id. Each header mapped costs two extra
                 ' queries, one here and one for Traslados. The empty list assigned above is
                 ' replaced by the returned list.
                 Impuesto.Retenciones = GetComplementoByOperationId5(Impuesto.Id)
-                Impuesto.Traslados = New System.Collections.Generic.List(Of LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Traslado)
+                Impuesto.Traslados = New System.Collections.Generic.List(Of Facturak.Entity.CLS_Traslado)
                 Impuesto.Traslados = GetComplementoByOperationId6(Impuesto.Id)
 
             End If
@@ -305,7 +305,7 @@ Namespace DataLayer
             End Try
         End Function
 
-        Public Function Insert(ByVal RecepcionPagos As EntityObjects.CLS_ComplementosPagosInfo) As Integer
+        Public Function Insert(ByVal RecepcionPagos As Facturak.Entity.CLS_ComplementosPagosInfo) As Integer
 
             Try
 
@@ -331,7 +331,7 @@ Namespace DataLayer
         ''' Same as Insert above but writes through the given connection string instead of the
         ''' instance one. The two field lists must stay identical.
         ''' </summary>
-        Public Function Insert(ByVal RecepcionPagos As EntityObjects.CLS_ComplementosPagosInfo, ByVal ConexionDataBase As String) As Integer
+        Public Function Insert(ByVal RecepcionPagos As Facturak.Entity.CLS_ComplementosPagosInfo, ByVal ConexionDataBase As String) As Integer
 
             Try
 
@@ -357,7 +357,7 @@ Namespace DataLayer
         ''' Only Version is written, so OperacionId and OperacionBookId keep the values set at
         ''' insert time.
         ''' </summary>
-        Public Function Update(ByVal RecepcionPagos As EntityObjects.CLS_ComplementosPagosInfo) As Integer
+        Public Function Update(ByVal RecepcionPagos As Facturak.Entity.CLS_ComplementosPagosInfo) As Integer
 
             Try
 
@@ -387,7 +387,7 @@ Namespace DataLayer
         ''' <summary>
         ''' Same as Update above, but against the given connection string.
         ''' </summary>
-        Public Function Update(ByVal RecepcionPagos As EntityObjects.CLS_ComplementosPagosInfo, ByVal ConexionDataBase As String) As Integer
+        Public Function Update(ByVal RecepcionPagos As Facturak.Entity.CLS_ComplementosPagosInfo, ByVal ConexionDataBase As String) As Integer
 
             Try
 

@@ -5,7 +5,7 @@ Imports System.Security.Cryptography
 Imports System.Web.Mail
 Imports System.XML
 
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 
 
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
@@ -16,11 +16,11 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Common.Services
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 
 
 	Partial Public Class CLS_ComplementosPagosDAL
-		Inherits CLS_BaseDataObject
+		Inherits Facturak.CLS_BaseDataObject
 
 		Private Const m_BookNameR3 As String = "RecepcionPagosDoctoRelacionado"
 
@@ -29,7 +29,7 @@ Namespace DataLayer
 		'-----------------------------------------------------------------------------
 		' Insert2
 		'-----------------------------------------------------------------------------
-		Public Function Insert2(ByVal Pago As EntityObjects.CLS_Pago, ConexionDataBse As String) As Integer
+		Public Function Insert2(ByVal Pago As Facturak.Entity.CLS_Pago, ConexionDataBse As String) As Integer
 			Try
 				Dim FieldValues As New List(Of CLS_FieldValues)
 
@@ -81,7 +81,7 @@ Namespace DataLayer
 		'-----------------------------------------------------------------------------
 		' Update2
 		'-----------------------------------------------------------------------------
-		Public Function Update2(ByVal Pago As EntityObjects.CLS_Pago) As Integer
+		Public Function Update2(ByVal Pago As Facturak.Entity.CLS_Pago) As Integer
 			Try
 				Dim FieldValues As New List(Of CLS_FieldValues)
 				With Pago
@@ -134,7 +134,7 @@ Namespace DataLayer
 		''' This overload matches the one above field for field but writes through the given
 		''' connection. Any field added to one should be added to the other.
 		''' </summary>
-		Public Function Update2(ByVal Pago As EntityObjects.CLS_Pago, ConexionDataBase As String) As Integer
+		Public Function Update2(ByVal Pago As Facturak.Entity.CLS_Pago, ConexionDataBase As String) As Integer
 			Try
 				Dim FieldValues As New List(Of CLS_FieldValues)
 				With Pago
@@ -184,7 +184,7 @@ Namespace DataLayer
 		'-----------------------------------------------------------------------------
 		' Insert3
 		'-----------------------------------------------------------------------------
-		Public Function Insert3(ByVal Doc As EntityObjects.CLS_DoctoRelacionado, Optional Is_eFact_ReceivedCFD As Boolean = False) As Integer
+		Public Function Insert3(ByVal Doc As Facturak.Entity.CLS_DoctoRelacionado, Optional Is_eFact_ReceivedCFD As Boolean = False) As Integer
 			Try
 				Dim FieldValues As New List(Of CLS_FieldValues)
 
@@ -232,7 +232,7 @@ Namespace DataLayer
 		''' Unlike the overload above, this one has no received flag and always writes to the issued
 		''' book, even when the target connection is given.
 		''' </summary>
-		Public Function Insert3(ByVal Doc As EntityObjects.CLS_DoctoRelacionado, ConexionDataBase As String) As Integer
+		Public Function Insert3(ByVal Doc As Facturak.Entity.CLS_DoctoRelacionado, ConexionDataBase As String) As Integer
 			Try
 				Dim FieldValues As New List(Of CLS_FieldValues)
 
@@ -267,7 +267,7 @@ Namespace DataLayer
 		'-----------------------------------------------------------------------------
 		' Update3
 		'-----------------------------------------------------------------------------
-		Public Function Update3(ByVal Doc As EntityObjects.CLS_DoctoRelacionado) As Integer
+		Public Function Update3(ByVal Doc As Facturak.Entity.CLS_DoctoRelacionado) As Integer
 			Try
 				Dim FieldValues As New List(Of CLS_FieldValues)
 				With Doc

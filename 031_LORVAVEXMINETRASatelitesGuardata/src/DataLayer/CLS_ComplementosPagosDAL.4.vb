@@ -1,15 +1,15 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.BusinessObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports LORVAVEX.MINETRA.Core.EntityObjects
 Imports LORVAVEX.MINETRA.Core.DataLayer.Utils
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums
 Imports System.Data.SqlClient
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 
-    Partial Public Class CLS_ComplementosPagosDAL : Inherits CLS_BaseDataObject
+    Partial Public Class CLS_ComplementosPagosDAL : Inherits Facturak.CLS_BaseDataObject
 
         'Inserción de Campos para el Libro de Complementos de Pago Transversal de Documentos Relacionados
 

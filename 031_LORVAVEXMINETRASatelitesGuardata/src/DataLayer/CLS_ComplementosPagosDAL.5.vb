@@ -1,10 +1,10 @@
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
     Partial Public Class CLS_ComplementosPagosDAL
-        Inherits CLS_BaseDataObject
+        Inherits Facturak.CLS_BaseDataObject
 
         ' Constants
         ''' <summary>

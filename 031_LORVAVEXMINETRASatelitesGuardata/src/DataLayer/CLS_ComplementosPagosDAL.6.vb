@@ -6,13 +6,13 @@ Imports LORVAVEX.EVRERA.GLOBAL
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.Helper
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
     Partial Public Class CLS_ComplementosPagosDAL
-        Inherits CLS_BaseDataObject
+        Inherits Facturak.CLS_BaseDataObject
 
         ''' <summary>
         ''' Marks payment PagoId in m_BookName2 as generated and links it to the receipt

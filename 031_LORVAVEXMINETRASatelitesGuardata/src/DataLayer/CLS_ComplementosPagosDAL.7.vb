@@ -5,9 +5,9 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.EVRERA.[GLOBAL]
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Partial Public Class CLS_ComplementosPagosDAL
-    Inherits CLS_BaseDataObject
+    Inherits Facturak.CLS_BaseDataObject
 
     ''' <summary>
     ''' Ensures the withheld-tax columns Retencion, TipoFactor, TasaOCuota, Base and Impuesto exist
@@ -38,7 +38,7 @@ Partial Public Class CLS_ComplementosPagosDAL
         Letra = PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(Letra)
 
         Dim oConfig As New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL
-        Dim GCfg As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo = oConfig.GetGeneralConfig
+        Dim GCfg As Facturak.Entity.CLS_GeneralConfigInfo = oConfig.GetGeneralConfig
 
 
         ' With no header schema, an empty schema or a TemplateId of 0 or less, nothing is created.
@@ -379,7 +379,7 @@ Partial Public Class CLS_ComplementosPagosDAL
         Letra = PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(Letra)
 
         Dim oConfig As New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL
-        Dim GCfg As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo = oConfig.GetGeneralConfig
+        Dim GCfg As Facturak.Entity.CLS_GeneralConfigInfo = oConfig.GetGeneralConfig
 
 
         ' Same guard as the withheld-tax check: no schema, no columns or a TemplateId of 0 or less

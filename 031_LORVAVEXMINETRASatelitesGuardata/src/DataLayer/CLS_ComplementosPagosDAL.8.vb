@@ -5,10 +5,10 @@ Imports LORVAVEX.EVRERA.BaseClass
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.Enums
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
-Namespace DataLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Partial Public Class CLS_ComplementosPagosDAL
-    Inherits CLS_BaseDataObject
+    Inherits Facturak.CLS_BaseDataObject
 
     ''' <summary>
     ''' Widens the payment string, certificate and seal columns of the header table to

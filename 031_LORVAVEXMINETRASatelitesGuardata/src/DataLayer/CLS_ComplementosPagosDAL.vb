@@ -1,11 +1,11 @@
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 
 
     Public Partial Class CLS_ComplementosPagosDAL
-		Inherits CLS_BaseDataObject
+		Inherits Facturak.CLS_BaseDataObject
 
         '******************************************
         'METADATA PROPERTIES
@@ -25,19 +25,19 @@ Namespace DataLayer
         Public Const m_BookName7 As String = "ComplementosPagosTotales"
 
 
-        Private m_FieldName As Object = New EntityObjects.CLS_ComplementosPagosInfo.FieldNames
+        Private m_FieldName As Object = New Facturak.Entity.CLS_ComplementosPagosInfo.FieldNames
 
-        Private m_FieldName2 As Object = New EntityObjects.CLS_Pago.FieldNames
+        Private m_FieldName2 As Object = New Facturak.Entity.CLS_Pago.FieldNames
 
-        Private m_FieldName3 As Object = New EntityObjects.CLS_DoctoRelacionado.FieldNames
+        Private m_FieldName3 As Object = New Facturak.Entity.CLS_DoctoRelacionado.FieldNames
 
-        Private m_FieldName4 As Object = New EntityObjects.CLS_Impuestos.FieldNames
+        Private m_FieldName4 As Object = New Facturak.Entity.CLS_Impuestos.FieldNames
 
-        Private m_FieldName5 As Object = New EntityObjects.CLS_Retencion.FieldNames
+        Private m_FieldName5 As Object = New Facturak.Entity.CLS_Retencion.FieldNames
 
-        Private m_FieldName6 As Object = New EntityObjects.CLS_Traslado.FieldNames
+        Private m_FieldName6 As Object = New Facturak.Entity.CLS_Traslado.FieldNames
 
-        Private m_FieldName7 As Object = New EntityObjects.CLS_PagosTotales.FieldNames
+        Private m_FieldName7 As Object = New Facturak.Entity.CLS_PagosTotales.FieldNames
 
         '<PROPERTY_GENERATOR>
 
@@ -121,42 +121,42 @@ Namespace DataLayer
 
 
         '<PROPERTY_GENERATOR>
-        Public ReadOnly Overridable Property FieldName() As EntityObjects.CLS_ComplementosPagosInfo.FieldNames
+        Public ReadOnly Overridable Property FieldName() As Facturak.Entity.CLS_ComplementosPagosInfo.FieldNames
             Get
-                Return CType(m_FieldName, EntityObjects.CLS_ComplementosPagosInfo.FieldNames)
+                Return CType(m_FieldName, Facturak.Entity.CLS_ComplementosPagosInfo.FieldNames)
             End Get
         End Property
 
-        Public ReadOnly Overridable Property FieldName2() As EntityObjects.CLS_Pago.FieldNames
+        Public ReadOnly Overridable Property FieldName2() As Facturak.Entity.CLS_Pago.FieldNames
             Get
-                Return CType(m_FieldName2, EntityObjects.CLS_Pago.FieldNames)
+                Return CType(m_FieldName2, Facturak.Entity.CLS_Pago.FieldNames)
             End Get
         End Property
 
-        Public ReadOnly Overridable Property FieldName3() As EntityObjects.CLS_DoctoRelacionado.FieldNames
+        Public ReadOnly Overridable Property FieldName3() As Facturak.Entity.CLS_DoctoRelacionado.FieldNames
             Get
-                Return CType(m_FieldName3, EntityObjects.CLS_DoctoRelacionado.FieldNames)
+                Return CType(m_FieldName3, Facturak.Entity.CLS_DoctoRelacionado.FieldNames)
             End Get
         End Property
 
-        Public ReadOnly Overridable Property FieldName4() As EntityObjects.CLS_Impuestos.FieldNames
+        Public ReadOnly Overridable Property FieldName4() As Facturak.Entity.CLS_Impuestos.FieldNames
             Get
-                Return CType(m_FieldName4, EntityObjects.CLS_Impuestos.FieldNames)
+                Return CType(m_FieldName4, Facturak.Entity.CLS_Impuestos.FieldNames)
             End Get
         End Property
-        Public ReadOnly Overridable Property FieldName5() As EntityObjects.CLS_Retencion.FieldNames
+        Public ReadOnly Overridable Property FieldName5() As Facturak.Entity.CLS_Retencion.FieldNames
             Get
-                Return CType(m_FieldName5, EntityObjects.CLS_Retencion.FieldNames)
+                Return CType(m_FieldName5, Facturak.Entity.CLS_Retencion.FieldNames)
             End Get
         End Property
-        Public ReadOnly Overridable Property FieldName6() As EntityObjects.CLS_Traslado.FieldNames
+        Public ReadOnly Overridable Property FieldName6() As Facturak.Entity.CLS_Traslado.FieldNames
             Get
-                Return CType(m_FieldName6, EntityObjects.CLS_Traslado.FieldNames)
+                Return CType(m_FieldName6, Facturak.Entity.CLS_Traslado.FieldNames)
             End Get
         End Property
-        Public ReadOnly Overridable Property FieldName7() As EntityObjects.CLS_PagosTotales.FieldNames
+        Public ReadOnly Overridable Property FieldName7() As Facturak.Entity.CLS_PagosTotales.FieldNames
             Get
-                Return CType(m_FieldName7, EntityObjects.CLS_PagosTotales.FieldNames)
+                Return CType(m_FieldName7, Facturak.Entity.CLS_PagosTotales.FieldNames)
             End Get
         End Property
 
@@ -317,7 +317,7 @@ Namespace DataLayer
             Try
                 Dim mngr As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA()
                 mngr.ConnectionString = ConnectionString
-                Dim gFacturas As New CLS_BaseDataObject()
+                Dim gFacturas As New Facturak.CLS_BaseDataObject()
                 gFacturas.ConnectionString = ConnectionString
 
                 ' Switches both readers to the second connection only when it is given and differs
@@ -327,7 +327,7 @@ Namespace DataLayer
 
                     mngr = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA()
                     mngr.ConnectionString = connectionStringGuardata
-                    gFacturas = New CLS_BaseDataObject()
+                    gFacturas = New Facturak.CLS_BaseDataObject()
                     gFacturas.ConnectionString = connectionStringGuardata
                 End If
 

@@ -1,6 +1,6 @@
 Imports System.Text
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums
@@ -11,9 +11,9 @@ Imports LORVAVEX.EVRERA.GLOBAL
 Imports System.Data
 
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
     Public Class CLS_DeliveryDAO
-        Inherits CLS_BaseDataObject
+        Inherits Facturak.CLS_BaseDataObject
 
 #Region "Constantes"
         ''' <summary>

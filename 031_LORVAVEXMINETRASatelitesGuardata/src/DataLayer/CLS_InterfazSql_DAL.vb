@@ -4,7 +4,7 @@ Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.EVRERA.ModelClass
 Imports LORVAVEX.EVRERA.BusinessLayer
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
     Public Class CLS_InterfazSql_DAL
 
 #Region "Variables"

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports LORVAVEX.EVRERA.DataAccess
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 Imports LORVAVEX.EVRERA
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK
@@ -9,7 +9,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Public Class CLS_gConf_ImportVirtualDAL
 
 #Region " Constructor "

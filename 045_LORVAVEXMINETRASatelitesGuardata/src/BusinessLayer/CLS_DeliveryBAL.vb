@@ -2,9 +2,9 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 
-Namespace BusinessLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 
     ''' <summary>
     ''' Business access to the book of customer delivery addresses. It covers lookups, the book and

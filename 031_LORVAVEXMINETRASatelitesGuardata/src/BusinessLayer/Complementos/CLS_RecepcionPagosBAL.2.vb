@@ -4,11 +4,11 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DataBase
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.eFacturasBS
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.Extensions
 Imports LORVAVEX.EVRERA
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
     Partial Public Class CLS_RecepcionPagosBAL
 
 

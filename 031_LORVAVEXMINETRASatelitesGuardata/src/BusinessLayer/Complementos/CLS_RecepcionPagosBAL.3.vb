@@ -1,8 +1,7 @@
 #Region "Imports"
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 Imports System.Drawing
 Imports System.Windows.Forms
@@ -10,7 +9,7 @@ Imports LORVAVEX.MINETRA.Satelites.Procnasa.Core.EntityObjects
 
 #End Region
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 
     Partial Public Class CLS_RecepcionPagosBAL
 

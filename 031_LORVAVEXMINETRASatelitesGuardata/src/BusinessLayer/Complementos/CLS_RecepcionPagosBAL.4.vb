@@ -1,12 +1,12 @@
 Imports System.Globalization
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports System.Linq
 Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
 Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 
 
     Partial Public Class CLS_RecepcionPagosBAL
@@ -18,7 +18,7 @@ Namespace BusinessLayer.Complementos
 
 #Region "Metodos"
 
-        Public Function GenerarPolizaPago_DorlaTixEntityObject(ByVal Pago As EntityObjects.Complementos.CLS_Pago, Optional ByVal EsCancelacion As Boolean = False) As String
+        Public Function GenerarPolizaPago_DorlaTixEntityObject(ByVal Pago As Facturak.EntityObjects.Complementos.CLS_Pago, Optional ByVal EsCancelacion As Boolean = False) As String
             Dim result As String = ""
 
             If Not Pago Is Nothing Then
@@ -138,12 +138,12 @@ Namespace BusinessLayer.Complementos
         End Function
 
 
-        Public Function Save(ByVal PagoList As List(Of EntityObjects.Complementos.CLS_Pago)) As Integer
+        Public Function Save(ByVal PagoList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago)) As Integer
             If Not PagoList Is Nothing AndAlso PagoList.Count > 0 Then
                 Dim FolioOP As Integer = 0
                 Dim FolioDR As Integer = 0
 
-                For Each pago As EntityObjects.Complementos.CLS_Pago In PagoList
+                For Each pago As Facturak.EntityObjects.Complementos.CLS_Pago In PagoList
                     ' Payments already in the catalog are not inserted or updated. ExistePago has
                     ' already copied their stored Id and IsGenerated onto them.
                     If Not ExistePago(pago) Then
@@ -174,11 +174,11 @@ Namespace BusinessLayer.Complementos
             End If
         End Function
 
-        Private Function ExistePago(ByVal PagoInfo As EntityObjects.Complementos.CLS_Pago) As Boolean
+        Private Function ExistePago(ByVal PagoInfo As Facturak.EntityObjects.Complementos.CLS_Pago) As Boolean
             Try
                 ' The lookup is by NoDeControl. The caller's object is changed: Id is set from the
                 ' catalog, or reset to 0 when the payment is not found.
-                Dim PagoCatalogoInfo As EntityObjects.Complementos.CLS_Pago = _RecepcionPagosDAO.GetPagoByNoDeControl(PagoInfo.NoDeControl)
+                Dim PagoCatalogoInfo As Facturak.EntityObjects.Complementos.CLS_Pago = _RecepcionPagosDAO.GetPagoByNoDeControl(PagoInfo.NoDeControl)
 
                 If Not PagoCatalogoInfo Is Nothing Then
                     PagoInfo.Id = PagoCatalogoInfo.Id
@@ -199,14 +199,14 @@ Namespace BusinessLayer.Complementos
         ''' </summary>
         ''' <param name="PagoList">Recibe por referencia la lista de pagoInfo</param>
         ''' <returns>Devuelve lista de pagos con los ids guardados</returns>
-        Public Function SaveMulti(ByRef PagoList As List(Of EntityObjects.Complementos.CLS_Pago)) As List(Of EntityObjects.Complementos.CLS_Pago)
+        Public Function SaveMulti(ByRef PagoList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago)) As List(Of Facturak.EntityObjects.Complementos.CLS_Pago)
 
             If Not PagoList Is Nothing AndAlso PagoList.Count > 0 Then
                 Dim FolioDR As Integer = 0
                 Dim iPagoIdx As Integer = 0
                 ' Unlike Save, there is no existence check here, so every payment is inserted even
                 ' if its NoDeControl is already stored.
-                For Each pago As EntityObjects.Complementos.CLS_Pago In PagoList
+                For Each pago As Facturak.EntityObjects.Complementos.CLS_Pago In PagoList
                     PagoList(iPagoIdx).Id = Insert2(pago)
                     For Each DocRel As CLS_DoctoRelacionado In pago.Documentos
                         DocRel.OperacionId = PagoList(iPagoIdx).Id
@@ -226,12 +226,12 @@ Namespace BusinessLayer.Complementos
             End If
         End Function
 
-        Public Function ActualizarPagos(ByVal IdPago As Integer, ByVal PagoList As List(Of EntityObjects.Complementos.CLS_Pago)) As Integer
-            Dim DocPago As New List(Of EntityObjects.Complementos.CLS_DoctoRelacionado)
+        Public Function ActualizarPagos(ByVal IdPago As Integer, ByVal PagoList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago)) As Integer
+            Dim DocPago As New List(Of Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado)
 
             If Not PagoList Is Nothing AndAlso PagoList.Count > 0 Then
 
-                For Each pago As EntityObjects.Complementos.CLS_Pago In PagoList
+                For Each pago As Facturak.EntityObjects.Complementos.CLS_Pago In PagoList
                     ' Every payment in the list is updated against the same IdPago. The first
                     ' element's Id ends up holding the result of the last update.
                     PagoList(0).Id = _RecepcionPagosDAO.UpdatePago(IdPago, pago)

@@ -3,7 +3,7 @@ Imports System.Xml
 Imports System.Linq
 Imports LORVAVEX.EVRERA
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 Partial Public Class CLS_RecepcionPagosBAL
 
     ''' <summary>

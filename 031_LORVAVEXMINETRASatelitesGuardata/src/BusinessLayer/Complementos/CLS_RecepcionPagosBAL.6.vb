@@ -1,4 +1,4 @@
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
 Imports CFDLib
 Imports System.Xml
@@ -6,7 +6,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports MinetraData
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 Partial Public Class CLS_RecepcionPagosBAL
 
 
@@ -15,12 +15,12 @@ Partial Public Class CLS_RecepcionPagosBAL
     ''' together with its related documents, withholdings and transferred taxes.
     ''' </summary>
     Public Function GetListPagosFromXML(CFDIXML As String) As List(Of CLS_Pago)
-        Dim ComplementoInfo As New EntityObjects.CLS_ComplementosPagosInfo()
-        Dim PagoInfo As New EntityObjects.CLS_Pago()
+        Dim ComplementoInfo As New Facturak.Entity.CLS_ComplementosPagosInfo()
+        Dim PagoInfo As New Facturak.Entity.CLS_Pago()
         Dim ComplementoPagosBal As New CLS_ComplementosPagosBAL()
         Dim PagoId As Integer = 0
         Dim keyComplemento As Integer = 0
-        Dim comprobante As New EntityObjects.CLS_ComprobanteInfo()
+        Dim comprobante As New Facturak.CLS_ComprobanteInfo()
         Dim Pagos As New List(Of CLS_Pago)
         Dim Pago As New CLS_Pago
         Dim DoctoRelacionado As New CLS_DoctoRelacionado
@@ -178,7 +178,7 @@ Partial Public Class CLS_RecepcionPagosBAL
     ''' </summary>
     Public Function ExportToXML2(ByVal folio As Integer, ByVal folder As String, ByVal FechaAlta As Date)
 
-        Dim comprobante As New EntityObjects.CLS_ComprobanteInfo()
+        Dim comprobante As New Facturak.CLS_ComprobanteInfo()
         Dim ComprobanteBal As New CLS_ComprobanteBAL()
 
         comprobante = ComprobanteBal.GetComprobanteByNum_DocFecha(folio, FechaAlta)
@@ -215,7 +215,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
         _RecepcionPagosDAO = New CLS_RecepcionPagosDAO
 
-        Dim comprobante As New EntityObjects.CLS_ComprobanteInfo()
+        Dim comprobante As New Facturak.CLS_ComprobanteInfo()
         Dim ComprobanteBal As New CLS_ComprobanteBAL()
         comprobante = ComprobanteBal.GetComprobanteByNum_DocFecha(idPAG, FechaALta)
 

@@ -15,12 +15,12 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Imports LORVAVEX.MINETRA.Estuder.MinetraFields
 Imports LORVAVEX.MINETRA.Logic
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports LORVAVEX.EVRERA
 Imports LORVAVEX.EVRERA.GLOBAL
 Imports LORVAVEX.XMLUtils
 Imports System.IO
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 Partial Public Class CLS_RecepcionPagosBAL
 
 #Region "Declaraciones"

@@ -1,7 +1,7 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 
 
 	Partial Public Class CLS_RecepcionPagosBAL

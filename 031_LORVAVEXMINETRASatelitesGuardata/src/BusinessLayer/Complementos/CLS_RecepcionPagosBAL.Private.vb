@@ -1,7 +1,6 @@
 #Region "Imports"
 
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports CFDLib.Entities.Cfd33
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
@@ -9,7 +8,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks
 #End Region
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
     Partial Public Class CLS_RecepcionPagosBAL
 
 #Region "Public Methods"
@@ -19,7 +18,7 @@ Namespace BusinessLayer.Complementos
         ''' line. Version is set only when the configured version is 3.3; any other setting leaves
         ''' it unset.
         ''' </summary>
-        Public Function Convert2Comprobante33(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo) As Comprobante
+        Public Function Convert2Comprobante33(ByVal OperacionInfo As Facturak.CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo) As Comprobante
 
             Try
 

@@ -1,8 +1,7 @@
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 
     Partial Public Class CLS_RecepcionPagosBAL
 

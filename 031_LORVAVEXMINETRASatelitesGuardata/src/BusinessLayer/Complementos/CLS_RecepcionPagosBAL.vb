@@ -7,7 +7,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
     Partial Public Class CLS_RecepcionPagosBAL
         Private _RecepcionPagosDAO As DataLayer.Complementos.CLS_RecepcionPagosDAO
         Private _Version As String = "4.4.8.5"

@@ -1,9 +1,9 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Multiempresa
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Multiempresa
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Guardata.Multiempresa
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entities.Guardata.Multiempresa
 
-Namespace BusinessLayer.Multiempresa
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Multiempresa
 
 Public Class CLS_BitacoraMultiempresa_BAL
     Public Const BookName As String = "BitacoraMultiempresa"

@@ -7,14 +7,14 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Common
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.NorlaVik
-Imports LORVAVEX.MINETRA.Satelites.NorlaVik.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports LORVAVEX.MINETRA.Satelites.NorlaVik.DataLayer
 Imports System.Text
 Imports System.Windows.Forms
 
-Namespace Global.LORVAVEX.MINETRA.Satelites.NorlaVik.DataLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
     Public Class CLS_RecepcionPagosDAO
-        Inherits CLS_BaseDataObject
+        Inherits Facturak.CLS_BaseDataObject
 
 #Region "Definicion de libro"
 
