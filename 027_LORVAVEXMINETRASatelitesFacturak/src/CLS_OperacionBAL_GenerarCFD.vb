@@ -20,7 +20,7 @@ Partial Public Class CLS_OperacionBAL
     ''' concept's amount is the sum of perceptions plus other payments over all entries, and the
     ''' payroll list itself is attached as the complement.
     ''' </summary>
-    Public Function Convert2ComprobanteNomina12(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo, ByVal ListaNomina As List(Of NominaEntity)) As ComprobanteEntity
+    Public Function Convert2ComprobanteNomina12(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo, ByVal ListaNomina As List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)) As ComprobanteEntity
         Try
             Dim __ComprobanteEntity As New ComprobanteEntity()
             With __ComprobanteEntity
@@ -40,12 +40,12 @@ Partial Public Class CLS_OperacionBAL
                 ' still carries a time.
                 If ((.Fecha.Hour = 0) AndAlso (.Fecha.Minute = 0) AndAlso (.Fecha.Second = 0)) Then .Fecha = New Date(.Fecha.Year, .Fecha.Month, .Fecha.Day, Now.Hour, Now.Minute, Now.Second)
 
-                For Each Nomina As NominaEntity In ListaNomina
+                For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                     .Descuento += Convert.ToDouble(Nomina.TotalDeducciones)
                 Next
                 .FormaDePago = "PAGO EN UNA SOLA EXHIBICION"
                 .MetodoDePago = "NOMINA"
-                For Each Nomina As NominaEntity In ListaNomina
+                For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                     .SubTotal += Convert.ToDouble(Nomina.TotalPercepciones + Nomina.TotalOtrosPagos)
                 Next
                 ' The first entry's Total is compared against sums over the whole list, with both
@@ -65,7 +65,7 @@ Partial Public Class CLS_OperacionBAL
                 With __ConceptoEntity
                     .Cantidad = 1
                     .Descripcion = "PAGO DE SALARIOS"
-                    For Each Nomina As NominaEntity In ListaNomina
+                    For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                         .ValorUnitario += Convert.ToDouble(Nomina.TotalPercepciones + Nomina.TotalOtrosPagos)
                     Next
                     .Importe = .ValorUnitario
@@ -107,7 +107,7 @@ Partial Public Class CLS_OperacionBAL
     ''' This is the 3.3 counterpart. It adds a concept discount, UsoCFDI "P01" and related CFDI
     ''' UUIDs, and sets no TipoCambio.
     ''' </summary>
-    Public Function Convert2ComprobanteNomina12V33(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo, ByVal ListaNomina As List(Of NominaEntity)) As CFDLib.Entities.Cfd33.Comprobante
+    Public Function Convert2ComprobanteNomina12V33(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo, ByVal ListaNomina As List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)) As CFDLib.Entities.Cfd33.Comprobante
         Try
             Dim descuento As Decimal
             Dim __ComprobanteEntity As New CFDLib.Entities.Cfd33.Comprobante()
@@ -122,7 +122,7 @@ Partial Public Class CLS_OperacionBAL
                 End If
                 If ((.Fecha.Hour = 0) AndAlso (.Fecha.Minute = 0) AndAlso (.Fecha.Second = 0)) Then .Fecha = New Date(.Fecha.Year, .Fecha.Month, .Fecha.Day, Now.Hour, Now.Minute, (Now.Second))
 
-                For Each Nomina As NominaEntity In ListaNomina
+                For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                     .Descuento += (Nomina.TotalDeducciones)
                     ' After the loop, descuento holds the summed deductions of all entries. It is
                     ' copied onto the single concept below, so the concept and the voucher carry
@@ -131,7 +131,7 @@ Partial Public Class CLS_OperacionBAL
                 Next
                 .FormaPago = "PAGO EN UNA SOLA EXHIBICION"
                 .MetodoPago = "PPD"
-                For Each Nomina As NominaEntity In ListaNomina
+                For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                     .SubTotal += (Nomina.TotalPercepciones + Nomina.TotalOtrosPagos)
                 Next
                 Dim __Monto As Decimal = (ListaNomina(0).Total)
@@ -150,7 +150,7 @@ Partial Public Class CLS_OperacionBAL
                 With __ConceptoEntity
                     .Cantidad = 1
                     .Descripcion = "PAGO DE SALARIOS"
-                    For Each Nomina As NominaEntity In ListaNomina
+                    For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                         .ValorUnitario += (Nomina.TotalPercepciones + Nomina.TotalOtrosPagos)
                     Next
                     .Importe = .ValorUnitario

@@ -7,7 +7,7 @@ Imports LORVAVEX.CFDLib
 Imports System.Data.SqlClient
 
 Partial Public Class CLS_OperacionDAO
-    Inherits CFDLib.CLS_BaseDataObject
+    Inherits CLS_BaseDataObject
 
     ''' <summary>
     ''' Returns Nothing when no header row matches the given Id. Otherwise it returns a new object,

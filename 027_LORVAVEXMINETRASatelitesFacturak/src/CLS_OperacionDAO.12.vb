@@ -5,8 +5,6 @@ Imports System.Data.OleDb
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    Public Shared ReadOnly Property BookName As String
-
 #Region "Funciones Publicas"
 
     ''' <summary>

@@ -9,8 +9,6 @@ Imports System.Data
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    Public Shared ReadOnly Property BookName As String
-
 #Region "Operacion"
 
 #Region "Facturar"

@@ -10,8 +10,6 @@ Imports LORVAVEX.EVRERA.DataAccess
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    Public Shared ReadOnly Property BookName As String
-
     ''' <summary>
     ''' CamposExtra is inserted verbatim after the Folio column with a leading comma. An empty
     ''' string adds no columns.

@@ -14,8 +14,6 @@ Imports Minetra.MOD_Reportes
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    Public Shared ReadOnly Property BookName As String
-
     ''' <summary>
     ''' Brings the detail table of template tbInfo up to seven required fields. For each field
     ''' it queues the missing column and inserts the missing template record, and all queued

@@ -10,7 +10,6 @@ Partial Public Class CLS_OperacionDAO
 #Region "Metodos Genericos"
 #Region "Variables de clase"
 
-    Public Shared ReadOnly Property BookName As String
 #End Region
 
 #End Region

@@ -482,7 +482,7 @@ Public Module MOD_Funciones
 
             If Not BookEbook.ChkifBookExists(BookName) Then
                 'Crear Template
-                Dim TemplateEbook As New CLS_Template
+                Dim TemplateEbook As New CoreFoundation.eBook.BusinessLayer.CLS_Template
                 Dim TemplateId As Integer
 
                 With TemplateEbook
@@ -523,7 +523,7 @@ Public Module MOD_Funciones
     ''' <param name="Template"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function CreateBook(ByVal BookName As String, ByVal Description As String, ByVal IsForModule As Boolean, ByVal Template As CLS_Template, ByVal Interno As Boolean, ByVal ConnectionString As String) As Integer
+    Public Function CreateBook(ByVal BookName As String, ByVal Description As String, ByVal IsForModule As Boolean, ByVal Template As CoreFoundation.eBook.BusinessLayer.CLS_Template, ByVal Interno As Boolean, ByVal ConnectionString As String) As Integer
 
         Dim objBook As CLS_Book
         Dim newbookInfo As CoreFoundation.eBook.EntityObjects.CLS_BookInfo

@@ -8,7 +8,6 @@ Partial Public Class CLS_IoXMLBAL
 
 #Region " Propiedades "
 
-    Public Property ConnectionString As String
 #End Region
 
 #Region " Funciones Para Comprobantes Version 3.3 "

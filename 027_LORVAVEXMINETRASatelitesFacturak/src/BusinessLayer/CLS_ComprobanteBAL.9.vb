@@ -34,7 +34,7 @@ Namespace BusinessLayer
         ''' Builds the attachments in the temp directory, sends them to the customer, marks the
         ''' invoice as sent, then deletes the temp files.
         ''' </summary>
-        Public Overridable Function SendByMailEx(ByVal ComprobanteInfo As CLS_ComprobanteInfo, _
+        Public Overridable Overloads Function SendByMailEx(ByVal ComprobanteInfo As CLS_ComprobanteInfo, _
                                                  ByVal RptDefault As DevExpress.XtraReports.UI.XtraReport, _
                                                  ByVal PrintTemplateInfo As CLS_PrintTemplateInfo) As Integer
             Try

@@ -11,7 +11,7 @@ Namespace BusinessLayer
     ''' </summary>
     Public Class CLS_eFacturasWatchServiceBAL
         'Miembros privados
-        Private WithEvents dr As CLS_FileSystemWatcherBAL
+        Private WithEvents dr As New CLS_FileSystemWatcherBAL
         Private b As CLS_ConfiguracionInfo
         Private inputDir As String
         Private outputDir As String

@@ -4,28 +4,6 @@ Namespace Data
 
         Private i As Integer
 
-#Region "Get and Set"
-
-#Region "Set"
-        Public Property BooksList As List(Of GuardataBooks)
-        Public Property IdMaestra As Integer
-        Public Property IdComprobante As Integer
-        Public Property IdImpuestoTras As Integer
-        Public Property IdImpuestoRet As Integer
-        Public Property IdPago As Integer
-        Public Property IdPagoDocto As Integer
-        Public Property IdPagoImpuesto As Integer
-        Public Property IdPagoTras As Integer
-        Public Property IdPagoRet As Integer
-        Public Property IdRecibo As Integer
-        Public Property IdComercioExterior As Integer
-        Public Property IdComercioExteriorMercancia As Integer
-        Public Property IdMercanciaDescripcionEspecifica As Integer
-#End Region
-
-#End Region
-
-
 #Region "DML"
 
         ''' <summary>

@@ -15,8 +15,6 @@ Partial Public Class CLS_gMaestraDAL
     Private oConn As String
     Private _Numero As Integer
 
-    Public Property ConnectionString As String
-
     ''' <summary>
     ''' Returns the CREATE PROCEDURE text without running it. The procedure yields two result sets:
     ''' a grouped summary of issued and received duplicates, then a per-row detail.

@@ -29,4 +29,7 @@ Namespace WsDalvolioTest
         End Property
     End Class
     
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>  _
+    Public Delegate Sub RecibeCFDCompletedEventHandler(ByVal sender As Object, ByVal e As RecibeCFDCompletedEventArgs)
+    
 End Namespace

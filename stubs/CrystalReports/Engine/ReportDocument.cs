@@ -56,6 +56,22 @@ namespace CrystalDecisions.CrystalReports.Engine
             File.WriteAllBytes(fileName, new byte[0]);
         }
 
+        public ExportOptions ExportOptions { get; } = new ExportOptions();
+
+        /// <summary>
+        /// Exports as ExportOptions says; the stand-in renders nothing, so a disk destination gets
+        /// an empty file.
+        /// </summary>
+        public void Export()
+        {
+            if (ExportOptions.ExportDestinationType == ExportDestinationType.DiskFile && ExportOptions.DestinationOptions is DiskFileDestinationOptions disk)
+                File.WriteAllBytes(disk.DiskFileName, new byte[0]);
+        }
+
+        public void Close()
+        {
+        }
+
         public void Dispose()
         {
         }

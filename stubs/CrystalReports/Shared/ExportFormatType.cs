@@ -4,6 +4,7 @@ namespace CrystalDecisions.Shared
     /// <summary>The file kinds a report is exported to.</summary>
     public enum ExportFormatType
     {
+        WordForWindows = 3,
         PortableDocFormat = 5
     }
 }

@@ -14,7 +14,7 @@ Namespace BusinessLayer.Addendas
 
         Public Const AddendaTypeCode As String = "Ralteno"
 
-        Public Overrides Sub MergeCfdAndAddenda(CfdInfo As CFDLib.Entities.CfdEntity, Addenda As Entities.CLS_AddendaInfo)
+        Public Overrides Sub MergeCfdAndAddenda(CfdInfo As CFDLib.Entities.CfdEntity, Addenda As CLS_AddendaInfo)
             MyBase.MergeCfdAndAddenda(CfdInfo, Addenda)
 
             ' Runs after the base merge, so the replacement applies to the XML that merge
@@ -23,7 +23,7 @@ Namespace BusinessLayer.Addendas
         End Sub
 
 
-        Public Overrides Sub ParseAddendaXml(CfdInfo As CFDLib.Entities.CfdEntity, OperacionInfo As Entities.CLS_OperacionInfo, AddendaInfo As Entities.CLS_AddendaInfo)
+        Public Overrides Sub ParseAddendaXml(CfdInfo As CFDLib.Entities.CfdEntity, OperacionInfo As CLS_OperacionInfo, AddendaInfo As CLS_AddendaInfo)
             Try
 
                 Dim Ds As DataSet = GetDataForAddenda(CfdInfo, OperacionInfo, AddendaInfo)
