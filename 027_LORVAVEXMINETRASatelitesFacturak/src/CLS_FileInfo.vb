@@ -261,7 +261,7 @@ Public Class CLS_FileInfo
     ''' <summary>
     ''' Starts as an empty list, never Nothing, after New.
     ''' </summary>
-    Public Property CCE As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+    Public Property CCE As List(Of Entity.CLS_ComercioExteriorInfo)
 
 
     ''' <summary>
@@ -274,7 +274,7 @@ Public Class CLS_FileInfo
         Receptor = New CLS_ClienteInfo
         EntregarA = New CLS_ClienteInfo
         Detalle = New List(Of CLS_OperacionDetalleInfo)
-        CCE = New List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+        CCE = New List(Of Entity.CLS_ComercioExteriorInfo)
     End Sub
 
 End Class

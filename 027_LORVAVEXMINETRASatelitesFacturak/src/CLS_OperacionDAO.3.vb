@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 
 
 Partial Public Class CLS_OperacionDAO
-    Inherits CoreFoundation.Common.DataLayer.CLS_BaseDataObject
+    Inherits CLS_BaseDataObject
 
 #Region "Instance variables"
 #End Region

@@ -6,7 +6,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Library
 Imports LORVAVEX.MINETRA.CoreFoundation.ConBase
 
 Partial Public Class CLS_OperacionDAO
-    Inherits LORVAVEX.MINETRA.CoreFoundation.Common.CLS_BaseDataObject
+    Inherits CLS_BaseDataObject
 #Region " Methods "
 
     ''' <summary>

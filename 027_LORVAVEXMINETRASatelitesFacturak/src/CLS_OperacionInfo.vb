@@ -42,7 +42,7 @@ Public Class CLS_OperacionInfo
     Protected m_Pago As String
     Protected m_cvectacontable As String
 
-    Protected m_CCE As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+    Protected m_CCE As List(Of Entity.CLS_ComercioExteriorInfo)
     Protected m_Saldo As Decimal
     Protected m_Liquidado As Decimal
     Protected m_GenPago As Boolean
@@ -1419,11 +1419,11 @@ Public Class CLS_OperacionInfo
     ''' <summary>
     ''' Starts as Nothing rather than an empty list. The getter returns the stored list itself.
     ''' </summary>
-    Property CCE() As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+    Property CCE() As List(Of Entity.CLS_ComercioExteriorInfo)
         Get
             Return Me.m_CCE
         End Get
-        Set(value As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo))
+        Set(value As List(Of Entity.CLS_ComercioExteriorInfo))
             Me.m_CCE = value
         End Set
     End Property

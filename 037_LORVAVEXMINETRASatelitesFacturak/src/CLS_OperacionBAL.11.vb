@@ -71,7 +71,7 @@ Partial Public Class CLS_OperacionBAL
             Dim GeneralConfig As CLS_EstuderConfigurationInfo = certificateBAL.GetConfig()
             'Cargar configuración general si no existe
             If MOD_General.gGeneralConfig Is Nothing Then
-                Dim generalConfigBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}
+                Dim generalConfigBAL As New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}
                 ' Loaded once and cached in the module. Later calls reuse it until something
                 ' resets it to Nothing.
                 MOD_General.gGeneralConfig = generalConfigBAL.LoadGeneralConfiguracion()
@@ -194,7 +194,7 @@ Partial Public Class CLS_OperacionBAL
             If iFolio.NextFolio > iFolio.LastFolio And MOD_General.gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v3_3 Then
                 Throw New Exception(String.Format("No hay folios disponibles para la serie [{0}]. Favor de verificar su serie.", SerieDocumentoInfo.Serie))
             End If
-            Dim recepcionPagosBAL As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL
+            Dim recepcionPagosBAL As New CLS_RecepcionPagosBAL
             Dim cfdivComprobante As New CFDLib.Entities.Cfd33.Comprobante
             ' The converter's result replaces the instance created on the previous line.
             cfdivComprobante = recepcionPagosBAL.Convert2Comprobante33(OperacionInfo, companiaInfo)

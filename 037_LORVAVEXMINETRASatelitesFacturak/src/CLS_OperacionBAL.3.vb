@@ -85,7 +85,7 @@ Partial Public Class CLS_OperacionBAL
                ' gGeneralConfig is shared and loaded once. This method later writes
                ' NoDecimalesCFD and possibly PSECFDI into it, so those changes outlive this call.
                If gGeneralConfig Is Nothing Then
-                   Dim generalBAL As New BusinessLayer.CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}
+                   Dim generalBAL As New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}
                    gGeneralConfig = generalBAL.LoadGeneralConfiguracion
                End If
                Dim company As New CLS_CompaniaBAL With {.ConnectionString = ConnectionString}
@@ -325,7 +325,7 @@ Partial Public Class CLS_OperacionBAL
                                Case "7"
                                    gGeneralConfig.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Xpress
                            End Select
-                           Dim GeneralConfigBal As New BusinessLayer.CLS_GeneralConfigBAL
+                           Dim GeneralConfigBal As New CLS_GeneralConfigBAL
                            GeneralConfigBal.Save(gGeneralConfig)
                        End If
 

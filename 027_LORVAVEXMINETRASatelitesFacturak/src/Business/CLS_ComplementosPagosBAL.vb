@@ -338,7 +338,7 @@ Namespace Business
                 ' CFDVersion, PSECFDI, the decimals and the credentials from it, so it must be in
                 ' place before the first of those reads.
                 If gGeneralConfig Is Nothing Then
-                    gGeneralConfig = (New BusinessLayer.CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}).LoadGeneralConfiguracion
+                    gGeneralConfig = (New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}).LoadGeneralConfiguracion
                 End If
 
                 'Obtener Informacion de la Empresa             

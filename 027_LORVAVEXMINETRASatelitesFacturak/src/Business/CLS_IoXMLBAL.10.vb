@@ -747,7 +747,7 @@ Namespace Business
                 ' The closing event and the log save run even when the import throws.
                 Callback.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "ImportarXmlComprobante", .MssgGral = "Importación finalizada completamente.", .MssgDet = "Si desea conocer la razon por la cual un comprobante no fue importado, puede descargar el archivo editable con los errores."})
 
-                Dim bizbitacora As New Business.CLS_BitacoraMultiempresa_BAL
+                Dim bizbitacora As New CLS_BitacoraMultiempresa_BAL
                 BitacoraMultiempresa.details = ListDetailsBitacoraMultiempresa
                 ' The imported count subtracts only unreadable UUIDs. Files that failed later are
                 ' still counted here, and their status is in the details.

@@ -461,7 +461,7 @@ Partial Public Class CLS_IoXMLBAL
                 ComprobanteInfo = New CLS_ComprobanteInfo()
 
 
-                Dim objRecepcion As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL()
+                Dim objRecepcion As New CLS_RecepcionPagosBAL()
                 Dim cls_pagoBAL As New CLS_ComplementosPagosBAL()
 
                 Dim gMaestraBAL As New CLS_gMaestraBAL()

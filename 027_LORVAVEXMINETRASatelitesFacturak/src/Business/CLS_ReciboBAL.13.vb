@@ -21,7 +21,7 @@ Partial Public Class CLS_ReciboBAL
     ''' other path ends in an exception, and every failure reaches the caller as a plain Exception
     ''' whose message carries the original text and stack trace.
     ''' </summary>
-    Public Function CreateNomina12Object3_3(ByVal Ds As Data.DataSet, ByVal Comprobante As Object) As CFDLib.Entities.Complementos.Nomina12.NominaEntity
+    Public Function CreateNomina12Object3_3(ByVal Ds As System.Data.DataSet, ByVal Comprobante As Object) As CFDLib.Entities.Complementos.Nomina12.NominaEntity
         Try
             Dim _Nomina As New CFDLib.Entities.Complementos.Nomina12.NominaEntity
             If Not Ds Is Nothing Then

@@ -277,7 +277,7 @@ Public Class CLS_CancelacionCFDI
             End If
 
             'Verificamos si la factura actual no cuenta con complementos de PAGO para poder ser cancelada
-            Dim lRecepcionPagosBAL As New Complementos.CLS_RecepcionPagosBAL
+            Dim lRecepcionPagosBAL As New CLS_RecepcionPagosBAL
             Dim ldtComplementosRecibidos As DataTable = lRecepcionPagosBAL.GetComprobantesByUUID(ComprobanteInfo.UUID)
             If ldtComplementosRecibidos IsNot Nothing Then
                 If ldtComplementosRecibidos.Rows.Count > 0 Then

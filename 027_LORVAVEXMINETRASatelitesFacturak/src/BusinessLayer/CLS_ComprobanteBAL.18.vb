@@ -85,7 +85,7 @@ Partial Public Class CLS_ComprobanteBAL
     ''' key is its absolute value. Zero or positive issues a "-NC" credit note that substitutes the
     ''' invoice found by that key.
     ''' </summary>
-    Public Sub GeneraNotaCredito(ByVal OperationInfo As CLS_OperacionInfo, ByVal Print As Boolean, ByVal RenvovikOnQConfigInfo As Interfaces.CLS_GalbedexOnQInfo)
+    Public Sub GeneraNotaCredito(ByVal OperationInfo As CLS_OperacionInfo, ByVal Print As Boolean, ByVal RenvovikOnQConfigInfo As EntityObjects.Interfaces.CLS_GalbedexOnQInfo)
         Try
             Dim OperationBAL As New CLS_OperacionBAL
             Dim serieBAL As New CLS_SerieBAL

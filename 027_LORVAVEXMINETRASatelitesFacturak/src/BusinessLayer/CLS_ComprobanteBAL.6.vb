@@ -321,7 +321,7 @@ Namespace BusinessLayer
                 End If
             End Try
         End Function
-        Public Function FaltanValoresEnComprobante(ByRef m_ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo) As Boolean
+        Public Function FaltanValoresEnComprobante(ByRef m_ComprobanteInfo As CLS_ComprobanteInfo) As Boolean
             FaltanValoresEnComprobante = False
             Dim ds As New DataSet("XmlDoc")
             Dim Index As Integer

@@ -11,7 +11,7 @@ Namespace DataLayer
     ''' Derived from CoreFoundation.eBook.DataLayer.Facturak.CLS_GeneralConfigDAL to add Methods
     ''' </summary>
     Public Class CLS_GeneralConfigDAO
-        Inherits CoreFoundation.eBook.DataLayer.Facturak.CLS_GeneralConfigDAL
+        Inherits Data.CLS_GeneralConfigDAL
 
 #Region "Variables"
         Public Const m_BookNamePrefix As String = "eFact_GralConfig"

@@ -223,7 +223,7 @@ Namespace BusinessLayer
                     Next
                 End If
 
-                Dim RecepcionPagosBAL As New Complementos.CLS_RecepcionPagosBAL
+                Dim RecepcionPagosBAL As New CLS_RecepcionPagosBAL
                 Dim ComprobantesRelacionadosPagoTable = RecepcionPagosBAL.GetComprobantesByUUID(ComprobanteInfo.UUID)
                 If ComprobantesRelacionadosPagoTable IsNot Nothing AndAlso ComprobantesRelacionadosPagoTable.Rows.Count > 0 Then
                     For Each Row As DataRow In ComprobantesRelacionadosPagoTable.Rows

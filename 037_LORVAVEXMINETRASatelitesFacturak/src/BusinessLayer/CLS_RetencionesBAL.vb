@@ -76,7 +76,7 @@ Namespace BusinessLayer
         ''' leaving this method is rewrapped with the method name.
         ''' </summary>
         Public Function CreateCfdWithLorvavexLibrary2(ByVal OperacionInfo As CFDLib.Entities.Retenciones.RetencionesEntity,
-                                ByVal AddendaInfo As CoreFoundation.eBook.EntityObjects.Facturak.CLS_AddendaInfo,
+                                ByVal AddendaInfo As CLS_AddendaInfo,
                                 ByVal SaveComprobante As Boolean,
                                 ByVal VerifyExistingComprobante As Boolean,
                                 ByVal UserInvoiceControl As Boolean,

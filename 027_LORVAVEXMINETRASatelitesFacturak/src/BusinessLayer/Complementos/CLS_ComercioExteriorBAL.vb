@@ -18,7 +18,7 @@ Public Class CLS_ComercioExteriorBAL
     ''' Both ids go to the DAO unchanged, and its list comes back as is. Nothing here filters, sorts
     ''' or checks the result.
     ''' </summary>
-    Public Function GetComplementoByOperationId(OperationBookId As Integer, OperationId As Integer) As List(Of Facturak.EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+    Public Function GetComplementoByOperationId(OperationBookId As Integer, OperationId As Integer) As List(Of Facturak.Entity.CLS_ComercioExteriorInfo)
         Return dv.GetComplementoByOperationId(OperationBookId, OperationId)
     End Function
 #Region "Bookstructure"

@@ -1026,7 +1026,7 @@ Public Class CLS_GalbedexOnQBAL
                     NuevoConcepto.Observaciones = TipoImporteConcepto
                     NuevoConcepto.ExtraNumerico1 = If(IsDBNull(rows(0)("MontoIVA").ToString), "0", If(String.IsNullOrEmpty(rows(0)("MontoIVA").ToString), "0", rows(0)("MontoIVA").ToString))
                     '------------------> se agrego para el Comprobante Fiscal 3.3 <-----------------------
-                    If IsNothing(MOD_General.gGeneralConfig) Then MOD_General.gGeneralConfig = New Business.CLS_GeneralConfigBAL().LoadGeneralConfiguracion
+                    If IsNothing(MOD_General.gGeneralConfig) Then MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion
                     If MOD_General.gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDv33 Then
                         ' Under CFDI 3.3 the catalog keys take their defaults only when the column
                         ' is DBNull; an empty text is kept as is.

@@ -263,7 +263,7 @@ Namespace BusinessLayer.Interfase
         Public Sub ContabilizaPagoCancelado(m_ComprobanteInfo As CLS_ComprobanteInfo, Num_Doc As String)
             'Codigo para contabilizar pagos
 
-            Dim PagosBAL As New Complementos.CLS_RecepcionPagosBAL
+            Dim PagosBAL As New CLS_RecepcionPagosBAL
             Dim m_PagoInfo = PagosBAL.GetComplementoByNumDoc(Num_Doc)
             Dim FolioSerie As String = m_ComprobanteInfo.FolioSeries
             Dim SerieBAL As New CLS_SerieBAL

@@ -16,7 +16,7 @@ Namespace BusinessLayer.Interfase
         ''' General configuration is reloaded on every call.
         ''' </summary>
         Public Function SetValuesToOperationEventos(ByVal SQLOperacionInfo As EntityObjects.CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo) As CLS_OperacionInfo
-            Dim generalConfig As New CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL
+            Dim generalConfig As New CLS_GeneralConfigBAL
             Dim generalConfigInfo As New CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo
             generalConfigInfo = generalConfig.LoadGeneralConfiguracion
             OperationInfo.FolioSerie = SQLOperacionInfo.FolioSerie

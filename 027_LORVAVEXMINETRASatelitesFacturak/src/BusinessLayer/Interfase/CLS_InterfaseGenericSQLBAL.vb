@@ -49,7 +49,7 @@ Namespace BusinessLayer.Interfase
                 ' The general configuration is loaded once and kept in the shared global for later
                 ' passes.
                 If IsNothing(gGeneralConfig) Then
-                    Dim gconfig As CLS_GeneralConfigInfo = New eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+                    Dim gconfig As CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
                     gGeneralConfig = gconfig
                 End If
                 While True
@@ -302,7 +302,7 @@ Namespace BusinessLayer.Interfase
                                     Else
                                         Dim oComp As New CLS_ComprobanteInfo
                                         Dim oDocRelacionados As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado) = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado)
-                                        Dim recepcionPagosBAL As New Complementos.CLS_RecepcionPagosBAL
+                                        Dim recepcionPagosBAL As New CLS_RecepcionPagosBAL
                                         oComprobante = comprobanteBAL.GetComprobante(oSerieInfo.Serie, Result)
                                         If Not IsNothing(oComprobante) Then
                                             Dim Resultcancel = comprobanteBAL.CancelaComprobante(oComprobante, False)
@@ -316,7 +316,7 @@ Namespace BusinessLayer.Interfase
                                             If oDocRelacionados.Count > 0 Then
                                                 For j As Integer = 0 To oDocRelacionados.Count - 1
                                                     'Obtener el complemento de pago relacionado con el documento relacionado
-                                                    Dim rowOperacion As DataRow = New Complementos.CLS_RecepcionPagosBAL().GetNum_DocBookIdByOperationID(oDocRelacionados(j).OperacionId)
+                                                    Dim rowOperacion As DataRow = New CLS_RecepcionPagosBAL().GetNum_DocBookIdByOperationID(oDocRelacionados(j).OperacionId)
                                                     oComp = comprobanteBAL.GetComprobanteByBookIdNum_Doc(rowOperacion(colCFD("bokb_bookid")), rowOperacion(colCFD("num_doc")))
                                                     comprobanteBAL.CancelaComprobante(oComp, True)
                                                     ContabilizaPagoCancelado(oComp, oDocRelacionados(j).OperacionId)
@@ -508,7 +508,7 @@ Namespace BusinessLayer.Interfase
 
                         For Each rowDGF_Header As DataRow In tblDGF_Header_Pago.Rows
                             Dim lstPagos As New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Pago)
-                            Dim recepcionPagosBAL As New Complementos.CLS_RecepcionPagosBAL
+                            Dim recepcionPagosBAL As New CLS_RecepcionPagosBAL
 
                             Dim oOperacion As New CLS_OperacionInfo
                             Dim IdOperacion As Integer = 0
@@ -855,7 +855,7 @@ Namespace BusinessLayer.Interfase
                                     SetNewMensaje(rowBitacora, 3, False, "Enviar vía MAIL o Imprimir el documento de Pago")
                                     If gSystemConfig.AutomaticSendToMailPagos OrElse gSystemConfig.AutomaticSendToPrinterPagos Then
                                         Try
-                                            Dim recepcionPagosBAL2 As New Complementos.CLS_RecepcionPagosBAL
+                                            Dim recepcionPagosBAL2 As New CLS_RecepcionPagosBAL
 
                                             Dim MailTo As String = String.Empty
                                             MailTo += If(Not String.IsNullOrEmpty(strEmail), strEmail, String.Empty)
@@ -912,7 +912,7 @@ Namespace BusinessLayer.Interfase
 
                                     rowBitacora = SetNewMensaje(InteGenOpera, 0, False, "PAG")
 
-                                    Dim recepcionPagosCancelBAL As New Complementos.CLS_RecepcionPagosBAL
+                                    Dim recepcionPagosCancelBAL As New CLS_RecepcionPagosBAL
 
                                     ' "0" means no document was found for this control number and
                                     ' series book.
@@ -1062,7 +1062,7 @@ Namespace BusinessLayer.Interfase
                                                     If oComp IsNot Nothing AndAlso oComp.Id > 0 Then
                                                         oComp = comprobanteBAL.GetComprobante(oComp)
                                                         If Not If(IsDBNull(oComp.AcuseCancelado), String.Empty, oComp.AcuseCancelado) = String.Empty Then
-                                                            Dim recepcionAcuseBAL As New Complementos.CLS_RecepcionPagosBAL
+                                                            Dim recepcionAcuseBAL As New CLS_RecepcionPagosBAL
                                                             recepcionAcuseBAL.EnvioCorreoPago(numDoc, String.Empty, False, False, False, String.Empty, String.Empty)
                                                         End If
                                                     End If

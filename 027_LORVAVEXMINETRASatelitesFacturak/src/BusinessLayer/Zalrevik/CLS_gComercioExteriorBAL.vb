@@ -51,7 +51,7 @@ Namespace BusinessLayer.Zalrevik
         ''' Pass-through to the DAO. No filtering, checking or caching happens here, and the list is
         ''' whatever the DAO returns for the two ids.
         ''' </summary>
-        Public Function GetComplementoByOperationId(OperationBookId As Integer, OperationId As Integer) As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+        Public Function GetComplementoByOperationId(OperationBookId As Integer, OperationId As Integer) As List(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_ComercioExteriorInfo)
             Return _ComercioExteriorDAO.GetComplementoByOperationId(OperationBookId, OperationId)
         End Function
 

@@ -9,7 +9,7 @@ Namespace DataLayer.Complementos
     ''' <remarks></remarks>
     Public Class CLS_VentaVehiculosDAO
 
-        Inherits CoreFoundation.Common.DataLayer.CLS_BaseDataObject
+        Inherits CLS_BaseDataObject
 
 #Region "Propiedades"
 

@@ -199,9 +199,9 @@ Namespace DataLayer.Guardata
         ''' Returns Nothing when no record matches the GeneralId. Database errors are rethrown to
         ''' the caller rather than swallowed, unlike in the Insert methods.
         ''' </summary>
-        Public Function GetComplementoByGenericId(GenericOperationId As Integer) As EntityObjects.Complementos.CLS_ComercioExteriorInfo
+        Public Function GetComplementoByGenericId(GenericOperationId As Integer) As Entity.CLS_ComercioExteriorInfo
             Dim dt As DataTable = New DataTable
-            Dim res As EntityObjects.Complementos.CLS_ComercioExteriorInfo = Nothing
+            Dim res As Entity.CLS_ComercioExteriorInfo = Nothing
 
             Try
                 Dim HeaderTableName As String = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(m_BookName)
@@ -228,9 +228,9 @@ Namespace DataLayer.Guardata
         ''' matches. Records come highest Pos first. Both arguments are integers, so formatting them
         ''' into the SQL needs no quoting.
         ''' </summary>
-        Public Function GetComplementoByOperationId(OperationBookId As Integer, OperationId As Integer) As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+        Public Function GetComplementoByOperationId(OperationBookId As Integer, OperationId As Integer) As List(Of Entity.CLS_ComercioExteriorInfo)
             Dim dt As DataTable = New DataTable
-            Dim Lista As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo) = New List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+            Dim Lista As List(Of Entity.CLS_ComercioExteriorInfo) = New List(Of Entity.CLS_ComercioExteriorInfo)
 
             Try
                 Dim HeaderTableName As String = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(m_BookName)
@@ -263,11 +263,11 @@ Namespace DataLayer.Guardata
         ''' Maps one header row. A Nothing row gives Nothing. Text columns fall back to an empty
         ''' string and numeric columns to 0 when the value is DBNull.
         ''' </summary>
-        Private Function LlenaListadoComercioExterior(dt As DataRow) As EntityObjects.Complementos.CLS_ComercioExteriorInfo
-            Dim res As EntityObjects.Complementos.CLS_ComercioExteriorInfo = Nothing
+        Private Function LlenaListadoComercioExterior(dt As DataRow) As Entity.CLS_ComercioExteriorInfo
+            Dim res As Entity.CLS_ComercioExteriorInfo = Nothing
 
             If dt IsNot Nothing Then
-                res = New EntityObjects.Complementos.CLS_ComercioExteriorInfo()
+                res = New Entity.CLS_ComercioExteriorInfo()
                 res.Id = dt("Id")
                 ' IIf evaluates both branches before it chooses one, so the column is read and
                 ' ToString is called even when the value is DBNull. That works because
@@ -643,7 +643,7 @@ Namespace DataLayer.Guardata
                 res.ValorUnitarioAduana = IIf(Not IsDBNull(dt("ValorUnitarioAduana")), dt("ValorUnitarioAduana"), 0)
                 res.ValorDolares = IIf(Not IsDBNull(dt("ValorDolares")), dt("ValorDolares"), 0)
 
-                res.DescripcionesEspecificas = New List(Of EntityObjects.Complementos.CLS_DescripcionEspecifica)
+                res.DescripcionesEspecificas = New List(Of Entity.CLS_DescripcionEspecifica)
                 ' Each goods row queries its own specific descriptions, keyed by the Id column of
                 ' this row.
                 res.DescripcionesEspecificas = GetComplementoByOperationId3(0, dt("Id"))
@@ -656,9 +656,9 @@ Namespace DataLayer.Guardata
         ''' Returns an empty list, never Nothing, when the book has no header table or no row
         ''' matches. Rows come highest Pos first.
         ''' </summary>
-        Public Function GetComplementoByOperationId3(OperationBookId As Integer, OperationId As Integer) As List(Of EntityObjects.Complementos.CLS_DescripcionEspecifica)
+        Public Function GetComplementoByOperationId3(OperationBookId As Integer, OperationId As Integer) As List(Of Entity.CLS_DescripcionEspecifica)
             Dim dt As DataTable = New DataTable
-            Dim Lista As List(Of EntityObjects.Complementos.CLS_DescripcionEspecifica) = New List(Of EntityObjects.Complementos.CLS_DescripcionEspecifica)
+            Dim Lista As List(Of Entity.CLS_DescripcionEspecifica) = New List(Of Entity.CLS_DescripcionEspecifica)
 
             Try
                 Dim HeaderTableName As String = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(m_BookName3)
@@ -689,11 +689,11 @@ Namespace DataLayer.Guardata
         ''' Only the four text columns are mapped, each falling back to an empty string when DBNull.
         ''' A Nothing row gives Nothing.
         ''' </summary>
-        Private Function LlenaListadoDescripcionEspecifica(dt As DataRow) As EntityObjects.Complementos.CLS_DescripcionEspecifica
-            Dim res As EntityObjects.Complementos.CLS_DescripcionEspecifica = Nothing
+        Private Function LlenaListadoDescripcionEspecifica(dt As DataRow) As Entity.CLS_DescripcionEspecifica
+            Dim res As Entity.CLS_DescripcionEspecifica = Nothing
 
             If dt IsNot Nothing Then
-                res = New EntityObjects.Complementos.CLS_DescripcionEspecifica()
+                res = New Entity.CLS_DescripcionEspecifica()
                 res.Marca = IIf(Not IsDBNull(dt("Marca")), dt("Marca"), String.Empty)
                 res.Modelo = IIf(Not IsDBNull(dt("Modelo")), dt("Modelo"), String.Empty)
                 res.SubModelo = IIf(Not IsDBNull(dt("SubModelo")), dt("SubModelo"), String.Empty)

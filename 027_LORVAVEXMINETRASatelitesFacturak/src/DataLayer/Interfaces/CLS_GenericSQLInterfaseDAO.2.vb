@@ -292,7 +292,7 @@ Namespace DataLayer.Interfaces
         ''' from GetGenericSQLOperationPagoDetail. If no row matches, the caller's object is
         ''' returned unchanged.
         ''' </summary>
-        Public Function GetGenericSQLOperationPago(ByVal SQLOperation As Complementos.CLS_Pago) As Facturak.EntityObjects.Complementos.CLS_Pago
+        Public Function GetGenericSQLOperationPago(ByVal SQLOperation As EntityObjects.Complementos.CLS_Pago) As Facturak.EntityObjects.Complementos.CLS_Pago
             Dim dtEncabezado As DataTable
             Try
                 If SQLOperation IsNot Nothing Then

@@ -119,7 +119,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
     ''' item in Mercancias. Each row ends with the literal '0'. Errors are rewrapped the same way as
     ''' in GetInsertDetailScriptPago.
     ''' </summary>
-    Public Function GetInsertCCEScript(ByVal CCE As Complementos.CLS_ComercioExteriorInfo) As String
+    Public Function GetInsertCCEScript(ByVal CCE As Entity.CLS_ComercioExteriorInfo) As String
 
         Try
             If CCE IsNot Nothing Then

@@ -12,7 +12,7 @@ Namespace DataLayer.Interfaces
     ''' SQLConnectionString; the book lookup uses the inherited ConnectionString.
     ''' </summary>
     Public Class CLS_DBFContpaqAdminPaq
-        Inherits EntityObjects.CLS_BaseDataObject
+        Inherits CLS_BaseDataObject
 
 #Region "CONSTANTES"
 
