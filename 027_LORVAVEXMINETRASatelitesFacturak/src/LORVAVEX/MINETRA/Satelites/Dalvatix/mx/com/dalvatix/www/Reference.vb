@@ -10,7 +10,7 @@ Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
 
-Namespace Global.LORVAVEX.MINETRA.Satelites.Dalvatix.mx.com.dalvatix.www
+Namespace mx.com.facturak.www
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0"),  _
