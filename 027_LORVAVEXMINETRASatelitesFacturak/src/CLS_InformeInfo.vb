@@ -8,7 +8,7 @@ Public Class CLS_InformeInfo
 
 #Region " Miembros "
 
-    Private _compania As EntityObjects.DefaultBooks.CLS_CompaniaInfo = Nothing
+    Private _compania As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = Nothing
     Private _comprobante As CLS_ComprobanteInfo = Nothing
     Private _oOperacion As CLS_OperacionInfo = Nothing
     Private _tipo_comprobante As CLS_TipoComprobanteInfo = Nothing
@@ -21,12 +21,12 @@ Public Class CLS_InformeInfo
     ''' the DataSet reference, so changes made through it are shared.
     ''' </summary>
     Private _DataSource As DataSet = Nothing
-    Public Property Compania As EntityObjects.DefaultBooks.CLS_CompaniaInfo
+    Public Property Compania As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo
         Get
             Return _compania
         End Get
 
-        Set(ByVal value As EntityObjects.DefaultBooks.CLS_CompaniaInfo)
+        Set(ByVal value As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo)
             _compania = value
         End Set
     End Property

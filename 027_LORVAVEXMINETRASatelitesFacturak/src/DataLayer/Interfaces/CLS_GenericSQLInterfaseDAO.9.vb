@@ -10,7 +10,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
     ''' any failure inside ends in an exception whose message starts with the "Error en la
     ''' generacion..." prefix.
     ''' </summary>
-    Public Function GetInsertDetailScriptPago(ByVal Detalle As Complementos.CLS_InterphaseDoctoRelacionado) As String
+    Public Function GetInsertDetailScriptPago(ByVal Detalle As EntityObjects.Complementos.CLS_InterphaseDoctoRelacionado) As String
 
         ' The Nothing check sits inside the Try, so its own exception also passes through the
         ' Catch below and gets the prefix added.

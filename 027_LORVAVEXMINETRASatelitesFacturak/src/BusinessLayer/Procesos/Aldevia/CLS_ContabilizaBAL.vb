@@ -129,13 +129,13 @@ Namespace BusinessLayer.Procesos.Aldevia
             End Try
         End Function
 
-        Public Overloads Function ContabilizaPFCxC_ALDEVIAPOLIZA_AUX(ePoliza_DatasetPxP As CLS_BookDataset, FechaPoliza As Date, nextFolioPxP As Integer, rowFactura As DataRow, Estatus As String, EsCancelacion As Boolean, Optional frmGenPoliza As Boolean = False) As List(Of EntityObjects.DefaultBooks.CLS_PolizaInfo)
+        Public Overloads Function ContabilizaPFCxC_ALDEVIAPOLIZA_AUX(ePoliza_DatasetPxP As CLS_BookDataset, FechaPoliza As Date, nextFolioPxP As Integer, rowFactura As DataRow, Estatus As String, EsCancelacion As Boolean, Optional frmGenPoliza As Boolean = False) As List(Of CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo)
             Dim Depto As String
             Dim numFactura As Integer
             Dim monto As Double
             Dim CveConceptoServicio As String
             Try
-                Dim Contabilidad As New List(Of EntityObjects.DefaultBooks.CLS_PolizaInfo)
+                Dim Contabilidad As New List(Of CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo)
                 ' General CxC configuration is loaded only when absent or unsaved (Id <= 0), so
                 ' repeated calls reuse it.
                 If ConfigGralCxCInfo Is Nothing OrElse ConfigGralCxCInfo.Id <= 0 Then Call CargaConfiguracionGeneralCxC()
@@ -339,11 +339,11 @@ Namespace BusinessLayer.Procesos.Aldevia
         ''' </summary>
         Private Overloads Function SetPolizaInfo(ByVal CtaContable As String, ByVal Referenciafin As Integer, ByVal Importe As Double, ByVal FolioPoliza As Integer,
                                                  ByVal SerieReferencia As String, ByVal Departamento As String, ByVal CveConceptoServicio As String, ByVal EsCancelacion As Boolean, Estatus As String, TotalAPagar As String,
-                                                 ByVal frmGenPoliza As Boolean) As EntityObjects.DefaultBooks.CLS_PolizaInfo
+                                                 ByVal frmGenPoliza As Boolean) As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo
 
             Try
-                Dim polizainfo As New EntityObjects.DefaultBooks.CLS_PolizaInfo
-                Dim polizinfo As EntityObjects.DefaultBooks.CLS_PolizaInfo = polizainfo, ctainfo As EntityObjects.DefaultBooks.CLS_CuentaContableInfo
+                Dim polizainfo As New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo
+                Dim polizinfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo = polizainfo, ctainfo As EntityObjects.DefaultBooks.CLS_CuentaContableInfo
 
                 Dim Letra As String = String.Empty
 
@@ -461,11 +461,11 @@ Namespace BusinessLayer.Procesos.Aldevia
 
         Private Overloads Function SetPolizaInfo2(ByVal CtaContable As String, ByVal Referenciafin As Integer, ByVal Importe As Double, ByVal FolioPoliza As Integer,
                                                  ByVal SerieReferencia As String, ByVal Departamento As String, ByVal CveConceptoServicio As String, ByVal EsCancelacion As Boolean,
-                                                  Estatus As String, TotalAPagar As String, ByVal frmGenPoliza As Boolean) As EntityObjects.DefaultBooks.CLS_PolizaInfo
+                                                  Estatus As String, TotalAPagar As String, ByVal frmGenPoliza As Boolean) As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo
 
             Try
-                Dim polizainfo As New EntityObjects.DefaultBooks.CLS_PolizaInfo
-                Dim polizinfo As EntityObjects.DefaultBooks.CLS_PolizaInfo = polizainfo, ctainfo As EntityObjects.DefaultBooks.CLS_CuentaContableInfo
+                Dim polizainfo As New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo
+                Dim polizinfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_PolizaInfo = polizainfo, ctainfo As EntityObjects.DefaultBooks.CLS_CuentaContableInfo
 
                 Dim Letra As String = String.Empty
 

@@ -1,0 +1,4 @@
+Namespace eBOOK.DataLayer.DefaultBooks
+    Public Class CLS_ProductDAO
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace eBook.BusinessLayer.DefaultBooks
+    Public Class CLS_ProductBAL
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace eBook.BusinessLayer.DefaultBooks
+    Public Class CLS_ProductSupplier
+    End Class
+End Namespace

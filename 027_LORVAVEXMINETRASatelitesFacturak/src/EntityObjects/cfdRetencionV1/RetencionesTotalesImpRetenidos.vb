@@ -1,0 +1,6 @@
+Namespace EntityObjects.cfdRetencionV1
+    <System.SerializableAttribute(),
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.sat.gob.mx/esquemas/retencionpago/1")>
+    Public Class RetencionesTotalesImpRetenidos
+    End Class
+End Namespace

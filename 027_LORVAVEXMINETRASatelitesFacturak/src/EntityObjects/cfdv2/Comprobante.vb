@@ -1,0 +1,7 @@
+Namespace EntityObjects.cfdv2
+    <System.SerializableAttribute(),
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True, [Namespace]:="http://www.sat.gob.mx/cfd/2"),
+     System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://www.sat.gob.mx/cfd/2", IsNullable:=False)>
+    Public Class Comprobante
+    End Class
+End Namespace

@@ -1,0 +1,6 @@
+Namespace EntityObjects.cfdv2
+    <System.SerializableAttribute(),
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.sat.gob.mx/cfd/2")>
+    Public Class t_Ubicacion
+    End Class
+End Namespace

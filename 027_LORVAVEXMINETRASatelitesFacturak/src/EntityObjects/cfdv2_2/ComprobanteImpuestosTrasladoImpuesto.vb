@@ -1,0 +1,8 @@
+Namespace EntityObjects.cfdv2_2
+    <System.SerializableAttribute(),
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.sat.gob.mx/cfd/2")>
+    Public Enum ComprobanteImpuestosTrasladoImpuesto
+        IVA
+        IEPS
+    End Enum
+End Namespace

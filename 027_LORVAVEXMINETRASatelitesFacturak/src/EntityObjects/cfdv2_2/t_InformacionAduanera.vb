@@ -1,0 +1,6 @@
+Namespace EntityObjects.cfdv2_2
+    <System.SerializableAttribute(),
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.sat.gob.mx/cfd/2")>
+    Public Class t_InformacionAduanera
+    End Class
+End Namespace
