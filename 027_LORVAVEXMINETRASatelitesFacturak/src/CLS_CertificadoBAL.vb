@@ -445,7 +445,7 @@ Public Class CLS_CertificadoBAL
                 .Description = "Ruta del Archivo de Llave Privada del Certificado"
                 .Documentation = "Ruta del Archivo de Llave Privada del Certificado"
                 .FieldName = Configuracion.KeyPath
-                .FieldType = FieldType.Varchar
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Varchar
                 .isMandatory = True
                 .Length = 50
                 .Letter = String.Empty
@@ -462,7 +462,7 @@ Public Class CLS_CertificadoBAL
                 .Description = "Ruta del Archivo de Certificado Sellos Digitales SAT"
                 .Documentation = "Ruta del Archivo de Certificado Sellos Digitales SAT"
                 .FieldName = Configuracion.CetificatePath
-                .FieldType = FieldType.Datetime
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Datetime
                 .isMandatory = True
                 .Length = 0
                 .Letter = String.Empty
@@ -479,7 +479,7 @@ Public Class CLS_CertificadoBAL
                 .Description = "Ruta del Archivo de Llave Privada SAT"
                 .Documentation = "Ruta del Archivo de Llave Privada SAT"
                 .FieldName = Configuracion.PfxPath
-                .FieldType = FieldType.Datetime
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Datetime
                 .isMandatory = True
                 .Length = 0
                 .Letter = String.Empty
@@ -496,7 +496,7 @@ Public Class CLS_CertificadoBAL
                 .Description = "Password de Certificados SAT"
                 .Documentation = "Password de Certificados SAT"
                 .FieldName = Configuracion.PasswordCertificado
-                .FieldType = FieldType.Blob
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Blob
                 .isMandatory = True
                 .Length = 0
                 .Letter = "x"c
@@ -513,7 +513,7 @@ Public Class CLS_CertificadoBAL
                 .Description = "Detalle de la Configuración"
                 .Documentation = "Detalle de la Configuración"
                 .FieldName = Configuracion.ConfigurationDetail
-                .FieldType = FieldType.Varchar
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Varchar
                 .MultiLine = True
                 .isMandatory = True
                 .Length = 4000
@@ -533,7 +533,7 @@ Public Class CLS_CertificadoBAL
                 .Description = "Timbre Fiscal Digital activado para recibir comprobantes?"
                 .Documentation = "Se selecciona Si, en el caso de que se cuente con las validaciones Xml de Facturak y se requiera carga automática de Facturas al ingresarlas a MineTra desde un archivo Xml"
                 .FieldName = Configuracion.TimbreFiscalDigitalActivado
-                .FieldType = FieldType.Blob
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Blob
                 .isMandatory = True
                 .Length = 50
                 .Letter = CoreFoundation_Generales_LibInterfaces.Enumeraciones.eLetters.Mayusculas
@@ -583,7 +583,7 @@ Public Class CLS_CertificadoBAL
                                                      New String() {GeneralCfg.AdministratorEmail},
                                                      "", String.Format(MensajesException._SmtpLogin_eSatelite_AsuntoMensaje, CertificateInfo.SerialNumber, DateDiff(DateInterval.Day, Now, CertificateInfo.ValidTo)), True, True, Nothing, GeneralCfg.SmtpSSL)
             If LastNotification Is Nothing Then
-                LastNotification = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ProjectVariableInfo With {.ProgramName = "APROVISION", .SectionName = "GENERAL", .VariableName = "LASTCERTIEXPNOTIF", .ValueType = FieldType.Datetime}
+                LastNotification = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ProjectVariableInfo With {.ProgramName = "APROVISION", .SectionName = "GENERAL", .VariableName = "LASTCERTIEXPNOTIF", .ValueType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Datetime}
             End If
             LastNotification.FechaValue = Now
             PVBll.Save(LastNotification)

@@ -35,102 +35,102 @@ Partial Public Class CLS_ComprobanteDAO
 
             With ComprobanteInfo
                 'Cfds
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.CertificateSerialNumber.ToString, .CertificateSerialNumber, FieldType.LORVAVEX_String)) 'Numero de certificado del CFD
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.CertificateSerialNumber.ToString, .CertificateSerialNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String)) 'Numero de certificado del CFD
                 ' The XML is trimmed of surrounding white space as it is stored. The property
                 ' itself keeps the untrimmed text.
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.CFDXML.ToString, .CFDXML.Trim, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.DigitalSeal.ToString, .DigitalSeal, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioApprovalNumber.ToString, .FolioApprovalNumber, FieldType.LORVAVEX_Integer)) 'Número de aprobacion del CFD
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioNumber.ToString, .FolioNumber, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioApprovalYear.ToString, .FolioApprovalYear, FieldType.LORVAVEX_Integer))  'Número de ano de aprobacion del CFD
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioSeries.ToString, .FolioSeries, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.OriginalString.ToString, .OriginalString, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.Version.ToString, .Version, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.Email.ToString, .Email, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.InvoiceDate.ToString, .InvoiceDate, FieldType.LORVAVEX_DateTime))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.CFDXML.ToString, .CFDXML.Trim, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.DigitalSeal.ToString, .DigitalSeal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioApprovalNumber.ToString, .FolioApprovalNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer)) 'Número de aprobacion del CFD
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioNumber.ToString, .FolioNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioApprovalYear.ToString, .FolioApprovalYear, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))  'Número de ano de aprobacion del CFD
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FolioSeries.ToString, .FolioSeries, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.OriginalString.ToString, .OriginalString, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.Version.ToString, .Version, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.Email.ToString, .Email, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.InvoiceDate.ToString, .InvoiceDate, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_DateTime))
 
                 'ComprobanteS
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.OperationType.ToString, .OperationType, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.SerieId.ToString, .SerieId, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.OperationBookId.ToString, .OperationBookId, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.OperationId.ToString, .OperationId, FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.OperationType.ToString, .OperationType, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.SerieId.ToString, .SerieId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.OperationBookId.ToString, .OperationBookId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.OperationId.ToString, .OperationId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ReceptorRFC.ToString, .ReceptorRfc, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ReceptorName.ToString, .ReceptorName, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ReceptorResponse.ToString, .ReceptorResponse, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ReceptorRFC.ToString, .ReceptorRfc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ReceptorName.ToString, .ReceptorName, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ReceptorResponse.ToString, .ReceptorResponse, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.SubTotal.ToString, .SubTotal, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Descuento.ToString, .Descuento, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.TasaIVA.ToString, .TasaIVA, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IVA.ToString, .Iva, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IVARetenido.ToString, .IvaRetenido, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ISRRetenido.ToString, .IsrRetenido, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Total.ToString, .Total, FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.SubTotal.ToString, .SubTotal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Descuento.ToString, .Descuento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.TasaIVA.ToString, .TasaIVA, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IVA.ToString, .Iva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IVARetenido.ToString, .IvaRetenido, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ISRRetenido.ToString, .IsrRetenido, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Total.ToString, .Total, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
 
                 ' Boolean flags are stored as integers, 1 for True and 0 for False. The same
                 ' holds for the other IIf flag fields below.
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsCancelled.ToString, IIf(.IsCancelled, 1, 0), FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsSent.ToString, IIf(.IsSent, 1, 0), FieldType.LORVAVEX_Integer))  'Esta enviado
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.NumeroControl.ToString, .NumeroControl, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.NumeroOrden.ToString, .NumeroOrden, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.NumeroRemision.ToString, .NumeroRemision, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsCancelled.ToString, IIf(.IsCancelled, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsSent.ToString, IIf(.IsSent, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))  'Esta enviado
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.NumeroControl.ToString, .NumeroControl, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.NumeroOrden.ToString, .NumeroOrden, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.NumeroRemision.ToString, .NumeroRemision, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Pedimento.ToString, .Pedimento, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.FechaPedimento.ToString, .FechaPedimento, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Aduana.ToString, .Aduana, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Pedimento.ToString, .Pedimento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.FechaPedimento.ToString, .FechaPedimento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Aduana.ToString, .Aduana, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsPaid.ToString, IIf(.IsPaid, 1, 0), FieldType.LORVAVEX_Integer))  'Se pagó
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsProgramado.ToString, IIf(.IsProgramado, 1, 0), FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsPaid.ToString, IIf(.IsPaid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))  'Se pagó
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsProgramado.ToString, IIf(.IsProgramado, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.UUID.ToString, .UUID, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.UUID.ToString, .UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
                 ' The stamping date is sent only when it is later than 1 January 1950. An
                 ' unset DateTime (year 1) leaves the field out of the list rather than writing
                 ' that value.
                 If .FechaTimbrado > New DateTime(1950, 1, 1) Then
-                    Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FechaTimbrado.ToString, .FechaTimbrado, FieldType.LORVAVEX_DateTime))
+                    Registro_Comprobante.Add(New CLS_FieldValues(CfdGenericFields.FechaTimbrado.ToString, .FechaTimbrado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_DateTime))
                 End If
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EmisorClave.ToString, .EmisorClave, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EmisorRFC.ToString, .EmisorRFC, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EmisorName.ToString, .EmisorName, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EmisorClave.ToString, .EmisorClave, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EmisorRFC.ToString, .EmisorRFC, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EmisorName.ToString, .EmisorName, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Moneda.ToString, .Moneda, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Paridad.ToString, .Paridad, FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Moneda.ToString, .Moneda, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Paridad.ToString, .Paridad, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ClaveCliente.ToString, .ClaveCliente, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Departamento.ToString, .Departamento, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.ClaveCliente.ToString, .ClaveCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Departamento.ToString, .Departamento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsInGuardata.ToString, IIf(.IsInGuardata, 1, 0), FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsValid.ToString, IIf(.IsValid, 1, 0), FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsCancelledInGuardata.ToString, IIf(.IsCancelledInGuardata, 1, 0), FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.PSECFDI.ToString, .PSECFDI, FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsInGuardata.ToString, IIf(.IsInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsValid.ToString, IIf(.IsValid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IsCancelledInGuardata.ToString, IIf(.IsCancelledInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.PSECFDI.ToString, .PSECFDI, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.TotalEnLetras.ToString, .TotalEnLetras, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.CertificadoSAT.ToString, .CertificadoSAT, FieldType.LORVAVEX_String))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.TimbreDigital.ToString, .TimbreDigital, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.TotalEnLetras.ToString, .TotalEnLetras, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.CertificadoSAT.ToString, .CertificadoSAT, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.TimbreDigital.ToString, .TimbreDigital, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EstatusRelacion.ToString, IIf(.EstatusRelacion, 1, 0), FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EstatusRelacion.ToString, IIf(.EstatusRelacion, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Sucursal.ToString, .Sucursal, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.Sucursal.ToString, .Sucursal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.LugarExpedicion.ToString, .LugarExpedicion, FieldType.LORVAVEX_String))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.LugarExpedicion.ToString, .LugarExpedicion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EstadoPagado.ToString, .EstadoPagado, FieldType.LORVAVEX_Integer))
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EstatusCancelacion.ToString, .EstatusCancelacion, FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EstadoPagado.ToString, .EstadoPagado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.EstatusCancelacion.ToString, .EstatusCancelacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
                 ' The cancellation provider is sent only when it is positive, so a zero or
                 ' negative value leaves the field out of the list.
                 If .PSECFDICAN > 0 Then
-                    Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.PSECFDICAN.ToString, .PSECFDICAN, FieldType.LORVAVEX_Integer))
+                    Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.PSECFDICAN.ToString, .PSECFDICAN, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
                 End If
                 ' The cancellation folio is added only when it has visible characters. Null,
                 ' empty or blank text leaves the field out of the list.
-                If Not String.IsNullOrWhiteSpace(.FolioCancelacion) Then Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.FolioCancelacion.ToString, .FolioCancelacion, FieldType.LORVAVEX_String))
+                If Not String.IsNullOrWhiteSpace(.FolioCancelacion) Then Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.FolioCancelacion.ToString, .FolioCancelacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_String))
 
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IDCliente.ToString, .IDCliente, FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.IDCliente.ToString, .IDCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
 
                 ' Para indicar una agrupación de comprobantes ya sea facturas o notas cargo / credito
-                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.AgrupacionId.ToString, .AgrupacionId, FieldType.LORVAVEX_Integer))
+                Registro_Comprobante.Add(New CLS_FieldValues(ComprobanteGenericFields.AgrupacionId.ToString, .AgrupacionId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.LORVAVEX_Integer))
             End With
 
             ' The row to update is found by ComprobanteInfo.Id in the named book. Every field

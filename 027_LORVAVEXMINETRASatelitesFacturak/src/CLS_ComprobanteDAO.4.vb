@@ -30,75 +30,75 @@ Partial Public Class CLS_ComprobanteDAO
             End If
 
             With ComprobanteInfo
-                Update_Values.Add(New CLS_FieldValues("CertificateSerialNumber", .CertificateSerialNumber, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("CFDXML", .CFDXML, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("DigitalSeal", .DigitalSeal, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("FolioApprovalNumber", .FolioApprovalNumber, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("FolioNumber", .FolioNumber, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("FolioApprovalYear", .FolioApprovalYear, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("FolioSeries", .FolioSeries, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("OriginalString", .OriginalString, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("Version", .Version, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("Email", .Email, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("InvoiceDate", .InvoiceDate, FieldType.Date))
-                Update_Values.Add(New CLS_FieldValues("OperationType", .OperationType, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("SerieId", .SerieId, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("OperationBookId", .OperationBookId, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("OperationId", .OperationId, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("ReceptorRfc", .ReceptorRfc, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("ReceptorName", .ReceptorName, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("ReceptorResponse", .ReceptorResponse, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("SubTotal", .SubTotal, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("Descuento", .Descuento, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("TasaIVA", .TasaIVA, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("Iva", .Iva, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("IvaRetenido", .IvaRetenido, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("IsrRetenido", .IsrRetenido, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("Total", .Total, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("Pedimento", .Pedimento, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("FechaPedimento", .FechaPedimento, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("Aduana", .Aduana, FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("CertificateSerialNumber", .CertificateSerialNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("CFDXML", .CFDXML, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("DigitalSeal", .DigitalSeal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("FolioApprovalNumber", .FolioApprovalNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("FolioNumber", .FolioNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("FolioApprovalYear", .FolioApprovalYear, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("FolioSeries", .FolioSeries, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("OriginalString", .OriginalString, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("Version", .Version, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("Email", .Email, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("InvoiceDate", .InvoiceDate, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
+                Update_Values.Add(New CLS_FieldValues("OperationType", .OperationType, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("SerieId", .SerieId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("OperationBookId", .OperationBookId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("OperationId", .OperationId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("ReceptorRfc", .ReceptorRfc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("ReceptorName", .ReceptorName, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("ReceptorResponse", .ReceptorResponse, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("SubTotal", .SubTotal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("Descuento", .Descuento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("TasaIVA", .TasaIVA, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("Iva", .Iva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("IvaRetenido", .IvaRetenido, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("IsrRetenido", .IsrRetenido, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("Total", .Total, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("Pedimento", .Pedimento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("FechaPedimento", .FechaPedimento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("Aduana", .Aduana, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 ' Boolean flags are stored as the integers 1 and 0, here and in the flag
                 ' fields below.
-                Update_Values.Add(New CLS_FieldValues("IsSent", IIf(.IsSent, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("NumeroControl", .NumeroControl, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("NumeroOrden", .NumeroOrden, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("NumeroRemision", .NumeroRemision, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("IsPaid", IIf(.IsPaid, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("IsProgramado", IIf(.IsProgramado, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("UUID", .UUID, FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("IsSent", IIf(.IsSent, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("NumeroControl", .NumeroControl, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("NumeroOrden", .NumeroOrden, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("NumeroRemision", .NumeroRemision, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("IsPaid", IIf(.IsPaid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("IsProgramado", IIf(.IsProgramado, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("UUID", .UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 ' FechaTimbrado is written only when it is later than 1 Jan 1950. An unset
                 ' Date (year 1) or any earlier date is left out of the update, so the stored
                 ' stamp date stays as it was.
                 If .FechaTimbrado > New Date(1950, 1, 1) Then
-                    Update_Values.Add(New CLS_FieldValues("FechaTimbrado", .FechaTimbrado, FieldType.Date))
+                    Update_Values.Add(New CLS_FieldValues("FechaTimbrado", .FechaTimbrado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
                 End If
 
-                Update_Values.Add(New CLS_FieldValues("EmisorClave", .EmisorClave, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("EmisorRFC", .EmisorRFC, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("EmisorName", .EmisorName, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("Moneda", .Moneda, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("Paridad", .Paridad, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("ClaveCliente", .ClaveCliente, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("Departamento", .Departamento, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("IsInGuardata", IIf(.IsInGuardata, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("IsValid", IIf(.IsValid, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("IsCancelledInGuardata", IIf(.IsCancelledInGuardata, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("PSECFDI", .PSECFDI, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("PDFFile", .PDFFile, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("EstatusRelacion", IIf(.EstatusRelacion, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("Sucursal", .Sucursal, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("TotalEnLetras", .TotalEnLetras, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("CertificadoSAT", .CertificadoSAT, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("TimbreDigital", .TimbreDigital, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("LugarExpedicion", .LugarExpedicion, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("EstadoPagado", .EstadoPagado, FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("EmisorClave", .EmisorClave, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("EmisorRFC", .EmisorRFC, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("EmisorName", .EmisorName, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("Moneda", .Moneda, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("Paridad", .Paridad, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("ClaveCliente", .ClaveCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("Departamento", .Departamento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("IsInGuardata", IIf(.IsInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("IsValid", IIf(.IsValid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("IsCancelledInGuardata", IIf(.IsCancelledInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("PSECFDI", .PSECFDI, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("PDFFile", .PDFFile, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("EstatusRelacion", IIf(.EstatusRelacion, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("Sucursal", .Sucursal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("TotalEnLetras", .TotalEnLetras, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("CertificadoSAT", .CertificadoSAT, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("TimbreDigital", .TimbreDigital, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("LugarExpedicion", .LugarExpedicion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("EstadoPagado", .EstadoPagado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
                 ' EstatusCancelacion is stored as its integer value.
-                Update_Values.Add(New CLS_FieldValues("EstatusCancelacion", CInt(.EstatusCancelacion), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("PSECFDICAN", .PSECFDICAN, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("FolioCancelacion", .FolioCancelacion, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("IDCliente", .IDCliente, FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("AgrupacionId", .AgrupacionId, FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("EstatusCancelacion", CInt(.EstatusCancelacion), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("PSECFDICAN", .PSECFDICAN, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("FolioCancelacion", .FolioCancelacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("IDCliente", .IDCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("AgrupacionId", .AgrupacionId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
             End With
 
             p_return = Functions.UpdateinBook(Book_Name, Update_Values, Nothing, ComprobanteInfo.Id, ConnectionString)
@@ -127,7 +127,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Dim Update_Values As New List(Of CLS_FieldValues)
 
-            Update_Values.Add(New CLS_FieldValues("Email", Valor, FieldType.Text))
+            Update_Values.Add(New CLS_FieldValues("Email", Valor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             Functions.UpdateinBook(Book_Name, Update_Values, Nothing, Id, ConnectionString)
             Return 1
         Catch ex As Exception
@@ -146,7 +146,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Dim Update_Values As New List(Of CLS_FieldValues)
 
-            Update_Values.Add(New CLS_FieldValues("ListaRelacion", Valor, FieldType.Text))
+            Update_Values.Add(New CLS_FieldValues("ListaRelacion", Valor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             Functions.UpdateinBook(Book_Name, Update_Values, Nothing, Id, ConnectionString)
             Return 1
         Catch ex As Exception
@@ -163,7 +163,7 @@ Partial Public Class CLS_ComprobanteDAO
         Try
             Dim Update_Values As New List(Of CLS_FieldValues)
             With ComprobanteInfo
-                Update_Values.Add(New CLS_FieldValues("Email", .Email, FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("Email", .Email, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             End With
             Return Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, Update_Values, Nothing, ComprobanteInfo.Id, ConnectionString)
 
@@ -180,9 +180,9 @@ Partial Public Class CLS_ComprobanteDAO
         Try
             Dim Update_Values As New List(Of CLS_FieldValues)
             With ComprobanteInfo
-                Update_Values.Add(New CLS_FieldValues("IsSent", IIf(.IsSent, 1, 0), FieldType.Integer))
-                Update_Values.Add(New CLS_FieldValues("Email", .Email, FieldType.Text))
-                Update_Values.Add(New CLS_FieldValues("PDFFile", .PDFFile, FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("IsSent", IIf(.IsSent, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                Update_Values.Add(New CLS_FieldValues("Email", .Email, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                Update_Values.Add(New CLS_FieldValues("PDFFile", .PDFFile, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             End With
             Return Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, Update_Values, Nothing, ComprobanteInfo.Id, ConnectionString)
 

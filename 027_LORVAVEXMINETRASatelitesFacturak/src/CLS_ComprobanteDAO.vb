@@ -77,23 +77,23 @@ Partial Public Class CLS_ComprobanteDAO
                 Field_Values.Add(New CLS_FieldValues("NUMEROCERTIFICADO", .CertificateSerialNumber))
                 Field_Values.Add(New CLS_FieldValues("CFDXML", .CFDXML.Trim))
                 Field_Values.Add(New CLS_FieldValues("DIGITALSEAL", .DigitalSeal))
-                Field_Values.Add(New CLS_FieldValues("FOLIOAPPROVALNUMBER", .FolioApprovalNumber, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("FOLIOAPPROVALNUMBER", .FolioApprovalNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Folio del SAT
                 Field_Values.Add(New CLS_FieldValues("FOLIONUMBER", .FolioNumber))
-                Field_Values.Add(New CLS_FieldValues("FOLIOAPPROVALYEAR", .FolioApprovalYear, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("FOLIOAPPROVALYEAR", .FolioApprovalYear, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Folio del SAT
                 Field_Values.Add(New CLS_FieldValues("FOLIOSERIES", .FolioSeries))
                 Field_Values.Add(New CLS_FieldValues("ORIGINALSTRING", .OriginalString))
                 Field_Values.Add(New CLS_FieldValues("VERSION", .Version))
                 Field_Values.Add(New CLS_FieldValues("EMAIL", .Email))
-                Field_Values.Add(New CLS_FieldValues("INVOICEDATE", .InvoiceDate, FieldType.DateTime)) 'Fecha del Comprobante
-                Field_Values.Add(New CLS_FieldValues("OPERATIONTYPE", .OperationType, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("INVOICEDATE", .InvoiceDate, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime)) 'Fecha del Comprobante
+                Field_Values.Add(New CLS_FieldValues("OPERATIONTYPE", .OperationType, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Tipo de Operación
-                Field_Values.Add(New CLS_FieldValues("SERIEID", .SerieId, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("SERIEID", .SerieId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Tipo de Serie
-                Field_Values.Add(New CLS_FieldValues("OPERATIONBOOKID", .OperationBookId, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("OPERATIONBOOKID", .OperationBookId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Libro de la Operación
-                Field_Values.Add(New CLS_FieldValues("OPERATIONID", .OperationId, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("OPERATIONID", .OperationId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Operación
                 Field_Values.Add(New CLS_FieldValues("RECEPTRFC", .ReceptorRfc))
                 'RFC del Receptor
@@ -101,21 +101,21 @@ Partial Public Class CLS_ComprobanteDAO
                 'Nombre del Receptor
                 Field_Values.Add(New CLS_FieldValues("RECEPTRESPONSE", .ReceptorResponse))
                 'Respuesta del Receptor
-                Field_Values.Add(New CLS_FieldValues("SUBTOTAL", .SubTotal, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("SUBTOTAL", .SubTotal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Subtotal
-                Field_Values.Add(New CLS_FieldValues("DESCUENTO", .Descuento, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("DESCUENTO", .Descuento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Descuento
-                Field_Values.Add(New CLS_FieldValues("TASAIVA", .TasaIVA, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("TASAIVA", .TasaIVA, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Tasa del IVA
-                Field_Values.Add(New CLS_FieldValues("IVA", .Iva, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("IVA", .Iva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Iva
-                Field_Values.Add(New CLS_FieldValues("IVARETENIDO", .IvaRetenido, FieldType.Number))
-                Field_Values.Add(New CLS_FieldValues("ISRRETENIDO", .IsrRetenido, FieldType.Number))
-                Field_Values.Add(New CLS_FieldValues("TOTAL", .Total, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("IVARETENIDO", .IvaRetenido, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("ISRRETENIDO", .IsrRetenido, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("TOTAL", .Total, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Total
-                Field_Values.Add(New CLS_FieldValues("ISCANCELLED", If(.IsCancelled, 1, 0), FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("ISCANCELLED", If(.IsCancelled, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Cancelado (si o no?)
-                Field_Values.Add(New CLS_FieldValues("ISSENT", If(.IsSent, 1, 0), FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("ISSENT", If(.IsSent, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Enviada (si o no?)
                 Field_Values.Add(New CLS_FieldValues("NUMEROCONTROL", .NumeroControl))
                 '  Nota de Credito venta Global,registrar la cantidad CFDI de facturas que involucra
@@ -126,24 +126,24 @@ Partial Public Class CLS_ComprobanteDAO
                 Field_Values.Add(New CLS_FieldValues("FECHAPEDIMENTO", .FechaPedimento))
                 Field_Values.Add(New CLS_FieldValues("ADUANA", .Aduana))
                 'Bug.78318-regsitro de aduana
-                Field_Values.Add(New CLS_FieldValues("ISPAID", If(.IsPaid, 1, 0), FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("ISPAID", If(.IsPaid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 Field_Values.Add(New CLS_FieldValues("UUID", .UUID))
                 If .FechaTimbrado > New DateTime(1950, 1, 1) Then
                     'Validar problema fecha de timbrado vacía
-                    Field_Values.Add(New CLS_FieldValues("FECHATIMBRADO", .FechaTimbrado, FieldType.DateTime))
+                    Field_Values.Add(New CLS_FieldValues("FECHATIMBRADO", .FechaTimbrado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
                 End If
                 Field_Values.Add(New CLS_FieldValues("EMISORCLAVE", .EmisorClave))
                 Field_Values.Add(New CLS_FieldValues("EMISORRFC", .EmisorRFC))
                 Field_Values.Add(New CLS_FieldValues("EMISORNAME", .EmisorName))
                 Field_Values.Add(New CLS_FieldValues("MONEDA", .Moneda))
-                Field_Values.Add(New CLS_FieldValues("PARIDAD", .Paridad, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("PARIDAD", .Paridad, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 Field_Values.Add(New CLS_FieldValues("CLAVECLIENTE", .ClaveCliente))
                 Field_Values.Add(New CLS_FieldValues("DEPARTAMENTO", .Departamento))
-                Field_Values.Add(New CLS_FieldValues("ISINGUARDATA", If(.IsInGuardata, 1, 0), FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("ISINGUARDATA", If(.IsInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 'Bug#71849
-                Field_Values.Add(New CLS_FieldValues("ISVALID", If(.IsValid, 1, 0), FieldType.Number))
-                Field_Values.Add(New CLS_FieldValues("ISCANCELLEDINGUARDATA", If(.IsCancelledInGuardata, 1, 0), FieldType.Number))
-                Field_Values.Add(New CLS_FieldValues("IDCLIENTE", .IDCliente, FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("ISVALID", If(.IsValid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("ISCANCELLEDINGUARDATA", If(.IsCancelledInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                Field_Values.Add(New CLS_FieldValues("IDCLIENTE", .IDCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
             End With
             Dim data As Integer
             data = Functions.InsertinBook(Book_Name, Field_Values, , ConnectionString)

@@ -20,7 +20,7 @@ Partial Public Class CLS_OperacionDAO
             Dim BookId As Integer = OperacionInfo.BookId
             Dim fieldsvalues As New List(Of CLS_FieldValues)
             With OperacionInfo
-                fieldsvalues.Add(New CLS_FieldValues("UUID", .UUID, FieldType.String))
+                fieldsvalues.Add(New CLS_FieldValues("UUID", .UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
 
             End With
             ' Returns the operation Id when UpdateinBook reports more than zero rows changed,
@@ -43,26 +43,26 @@ Partial Public Class CLS_OperacionDAO
 
             Dim fieldsvalues As New List(Of CLS_FieldValues)
 
-            fieldsvalues.Add(New CLS_FieldValues("FolioFiscal", OperacionInfo.FolioSerie, FieldType.String))
-            fieldsvalues.Add(New CLS_FieldValues("FolioFiscal_No", OperacionInfo.FolioNumber, FieldType.String))
-            fieldsvalues.Add(New CLS_FieldValues("Fecha_Doc", CStr(OperacionInfo.InvoiceDate), FieldType.Date))
-            fieldsvalues.Add(New CLS_FieldValues("CFD", CStr(OperacionInfo.CfdBookId), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("CFDI", CStr(OperacionInfo.CfdId), FieldType.Boolean))
-            ' Boolean flags are sent as the strings "1" and "0" with FieldType.Boolean, for
+            fieldsvalues.Add(New CLS_FieldValues("FolioFiscal", OperacionInfo.FolioSerie, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+            fieldsvalues.Add(New CLS_FieldValues("FolioFiscal_No", OperacionInfo.FolioNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+            fieldsvalues.Add(New CLS_FieldValues("Fecha_Doc", CStr(OperacionInfo.InvoiceDate), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
+            fieldsvalues.Add(New CLS_FieldValues("CFD", CStr(OperacionInfo.CfdBookId), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("CFDI", CStr(OperacionInfo.CfdId), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            ' Boolean flags are sent as the strings "1" and "0" with CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean, for
             ' example IsGenerated = True gives "1".
-            fieldsvalues.Add(New CLS_FieldValues("Generada", CStr(IIf(OperacionInfo.IsGenerated, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("UUID", OperacionInfo.UUID, FieldType.String))
+            fieldsvalues.Add(New CLS_FieldValues("Generada", CStr(IIf(OperacionInfo.IsGenerated, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("UUID", OperacionInfo.UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
             ' Fecha_Timbrado is written only for dates after 1950-01-01. An unset DateTime
             ' (0001-01-01) is skipped, so the stored stamping date stays as it was instead of
             ' being overwritten.
             If OperacionInfo.FechaTimbrado > New DateTime(1950, 1, 1) Then
-                fieldsvalues.Add(New CLS_FieldValues("Fecha_Timbrado", CStr(OperacionInfo.FechaTimbrado), FieldType.Date))
+                fieldsvalues.Add(New CLS_FieldValues("Fecha_Timbrado", CStr(OperacionInfo.FechaTimbrado), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
             End If
 
-            fieldsvalues.Add(New CLS_FieldValues("Programado", CStr(IIf(OperacionInfo.IsProgramado, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("Pagado", CStr(IIf(OperacionInfo.IsPaid, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("Cancelado", CStr(IIf(OperacionInfo.IsCancelled, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("Programado", CStr(IIf(OperacionInfo.IsProgramado, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("Pagado", CStr(IIf(OperacionInfo.IsPaid, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("Cancelado", CStr(IIf(OperacionInfo.IsCancelled, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
 
 
             result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id)
@@ -81,8 +81,8 @@ Partial Public Class CLS_OperacionDAO
             Dim result As Integer
             Dim fieldsvalues As New List(Of CLS_FieldValues)
 
-            fieldsvalues.Add(New CLS_FieldValues("Cancelado", CStr(IIf(OperacionInfo.IsCancelled, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("Cancelado_On", OperacionInfo.CancelledOn, FieldType.Date))
+            fieldsvalues.Add(New CLS_FieldValues("Cancelado", CStr(IIf(OperacionInfo.IsCancelled, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("Cancelado_On", OperacionInfo.CancelledOn, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
             result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id)
 
             Return result
@@ -96,8 +96,8 @@ Partial Public Class CLS_OperacionDAO
             Dim result As Integer
             Dim fieldsvalues As New List(Of CLS_FieldValues)
 
-            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT_On", OperacionInfo.CancelledOnSAT, FieldType.Date))
+            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT_On", OperacionInfo.CancelledOnSAT, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
             result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id)
 
             Return result
@@ -121,10 +121,10 @@ Partial Public Class CLS_OperacionDAO
             ' Both the local Cancelado flag and its date are taken from the SAT values. After
             ' this call the local and SAT cancellation columns always hold the same flag and
             ' date.
-            fieldsvalues.Add(New CLS_FieldValues("Cancelado", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("Cancelado_On", OperacionInfo.CancelledOnSAT, FieldType.Date))
-            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT_On", OperacionInfo.CancelledOnSAT, FieldType.Date))
+            fieldsvalues.Add(New CLS_FieldValues("Cancelado", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("Cancelado_On", OperacionInfo.CancelledOnSAT, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
+            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT_On", OperacionInfo.CancelledOnSAT, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
             result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id)
 
             Return result
@@ -137,11 +137,11 @@ Partial Public Class CLS_OperacionDAO
             Dim result As Integer
             Dim fieldsvalues As New List(Of CLS_FieldValues)
 
-            fieldsvalues.Add(New CLS_FieldValues("Programado", CStr(IIf(OperacionInfo.IsProgramado, 1, 0)), FieldType.Boolean))
-            fieldsvalues.Add(New CLS_FieldValues("Pagado", CStr(IIf(OperacionInfo.IsPaid, 1, 0)), FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("Programado", CStr(IIf(OperacionInfo.IsProgramado, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+            fieldsvalues.Add(New CLS_FieldValues("Pagado", CStr(IIf(OperacionInfo.IsPaid, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
             ' POA is written with PaidOn whatever IsPaid holds, so clearing the paid flag
             ' still stores the date passed in.
-            fieldsvalues.Add(New CLS_FieldValues("POA", CStr(OperacionInfo.PaidOn), FieldType.Date))
+            fieldsvalues.Add(New CLS_FieldValues("POA", CStr(OperacionInfo.PaidOn), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
             result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id)
 
             Return result
@@ -158,9 +158,9 @@ Partial Public Class CLS_OperacionDAO
             ' Only one folio column is written per call. EsCancelacion selects the
             ' cancellation voucher column, and the other column is left untouched.
             If EsCancelacion = False Then
-                fieldsvalues.Add(New CLS_FieldValues("PolizaCxC_Folio", OperacionInfo.cxcFolioPoliza, FieldType.String))
+                fieldsvalues.Add(New CLS_FieldValues("PolizaCxC_Folio", OperacionInfo.cxcFolioPoliza, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
             Else
-                fieldsvalues.Add(New CLS_FieldValues("PolCxCCanc_Folio", OperacionInfo.cxcFolioPolizaCanc, FieldType.String))
+                fieldsvalues.Add(New CLS_FieldValues("PolCxCCanc_Folio", OperacionInfo.cxcFolioPolizaCanc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
             End If
 
 
@@ -181,7 +181,7 @@ Partial Public Class CLS_OperacionDAO
             Dim result As Integer
             Dim fieldsvalues As New List(Of CLS_FieldValues)
 
-            fieldsvalues.Add(New CLS_FieldValues("PDF_Comprobante", OperacionInfo.PDFFile, FieldType.String))
+            fieldsvalues.Add(New CLS_FieldValues("PDF_Comprobante", OperacionInfo.PDFFile, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
             result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id)
 
             Return result

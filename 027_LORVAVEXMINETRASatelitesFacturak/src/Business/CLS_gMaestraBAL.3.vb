@@ -427,7 +427,7 @@ Namespace Business
             With aFilterReport
                 .FilterName = "Num"
                 .FilterPrompt = "Folio"
-                .FieldType = FieldType.Combo
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Combo
                 .CompareOperator = eFilterOperator.Equal
                 ' The Folio filter is optional, so the report can run without it.
                 .Obligatorio = False
@@ -663,7 +663,7 @@ Namespace Business
             With aFilterReport
                 .FilterName = "Origen"
                 .FilterPrompt = "Origen de Factura"
-                .FieldType = FieldType.Combo
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Combo
                 .CompareOperator = eFilterOperator.Equal
                 .Obligatorio = True
                 ' When the user picks nothing, the default "Personalizado" matches the value the
@@ -676,7 +676,7 @@ Namespace Business
             With aFilterReport
                 .FilterName = "sOrigen"
                 .FilterPrompt = "Central de Pagos"
-                .FieldType = FieldType.Combo
+                .FieldType = CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Combo
                 .CompareOperator = eFilterOperator.Equal
                 .Obligatorio = True
                 .DefaultValue = "CentraliZado"

@@ -19,59 +19,59 @@ Partial Public Class CLS_gMaestraDAL
                     ' Each entry pairs a column name with its value and a FieldType. The FieldType
                     ' decides how the value is written.
                     Dim fields As New List(Of CLS_FieldValues)
-                    fields.Add(New CLS_FieldValues("FechaTimbrado", .FechaTimbrado, FieldType.Date))
-                    fields.Add(New CLS_FieldValues("Folio", .Folio, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("IVA", .Iva, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("Origen", .Origen, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("IDPDF", .IdPDF, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("RazonSocialEmisor", .RazonSocialEmisor, FieldType.Text)) 'RazonSocialOrigen
-                    fields.Add(New CLS_FieldValues("RazonSocialReceptor", .RazonSocialReceptor, FieldType.Text)) 'RazonSocialDestino
-                    fields.Add(New CLS_FieldValues("RFCEmisor", .RFCEmisor, FieldType.Text)) 'RFCOrigen
-                    fields.Add(New CLS_FieldValues("RFCReceptor", .RFCReceptor, FieldType.Text)) 'RFCDestino
-                    fields.Add(New CLS_FieldValues("Serie", .Serie, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("Subtotal", .Subtotal, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("Total", .Total, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("UUID", .uuid, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("XML", .XML, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("TipoDocumento", .TipoComprobante, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("AgrupacionId", .AgrupacionId, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("anio", .Año, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("mes", .Mes, FieldType.Text))
+                    fields.Add(New CLS_FieldValues("FechaTimbrado", .FechaTimbrado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
+                    fields.Add(New CLS_FieldValues("Folio", .Folio, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("IVA", .Iva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("Origen", .Origen, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("IDPDF", .IdPDF, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("RazonSocialEmisor", .RazonSocialEmisor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text)) 'RazonSocialOrigen
+                    fields.Add(New CLS_FieldValues("RazonSocialReceptor", .RazonSocialReceptor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text)) 'RazonSocialDestino
+                    fields.Add(New CLS_FieldValues("RFCEmisor", .RFCEmisor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text)) 'RFCOrigen
+                    fields.Add(New CLS_FieldValues("RFCReceptor", .RFCReceptor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text)) 'RFCDestino
+                    fields.Add(New CLS_FieldValues("Serie", .Serie, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("Subtotal", .Subtotal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("Total", .Total, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("UUID", .uuid, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("XML", .XML, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("TipoDocumento", .TipoComprobante, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("AgrupacionId", .AgrupacionId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("anio", .Año, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("mes", .Mes, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                     ' Booleans are stored as 1 or 0 in numeric columns. isValid and
                     ' isCanceladoContabilizado below follow the same rule.
-                    fields.Add(New CLS_FieldValues("isCancelado", IIf(.Cancelado, 1, 0), FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("Moneda", .Moneda, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("TipoCambio", .TipoDeCambio, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("Informacion", .Informacion, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("IsValid", IIf(.IsValid, 1, 0), FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("ClaveNomina", .ClaveNomina, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("TipoNomina", .TipoNomina, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("PeriodicidadPago", .PeriodicidadPago, FieldType.Text))
+                    fields.Add(New CLS_FieldValues("isCancelado", IIf(.Cancelado, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("Moneda", .Moneda, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("TipoCambio", .TipoDeCambio, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("Informacion", .Informacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("IsValid", IIf(.IsValid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("ClaveNomina", .ClaveNomina, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("TipoNomina", .TipoNomina, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("PeriodicidadPago", .PeriodicidadPago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                     ' A Date left at its default has year 1, so with this check no FechaPago
                     ' column is sent and the row keeps whatever the column gets when omitted. Any
                     ' year up to 1900 is skipped the same way.
-                    If .FechaPago.Year > 1900 Then fields.Add(New CLS_FieldValues("FechaPago", .FechaPago, FieldType.Date))
+                    If .FechaPago.Year > 1900 Then fields.Add(New CLS_FieldValues("FechaPago", .FechaPago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
                     ' Same rule as FechaPago: only years after 1900 are written.
-                    If .FechaFacturacion.Year > 1900 Then fields.Add(New CLS_FieldValues("FechaFacturacion", .FechaFacturacion, FieldType.Date))
-                    fields.Add(New CLS_FieldValues("isCanceladoContabilizado", IIf(.CanceladoContabilizado, 1, 0), FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("AcuseCancelado", .AcuseCancelado, FieldType.Text))
+                    If .FechaFacturacion.Year > 1900 Then fields.Add(New CLS_FieldValues("FechaFacturacion", .FechaFacturacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date))
+                    fields.Add(New CLS_FieldValues("isCanceladoContabilizado", IIf(.CanceladoContabilizado, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("AcuseCancelado", .AcuseCancelado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
-                    fields.Add(New CLS_FieldValues("ISHPorcentaje", .ISHPorcentaje, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("ISHImporte", .ISHImporte, FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("ISHPorcentaje", .ISHPorcentaje, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("ISHImporte", .ISHImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
 
-                    fields.Add(New CLS_FieldValues("Sucursal", .Sucursal, FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("Sucursal", .Sucursal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
 
-                    fields.Add(New CLS_FieldValues("VersionCFDI", .VersionCFDI, FieldType.Text))
+                    fields.Add(New CLS_FieldValues("VersionCFDI", .VersionCFDI, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
-                    fields.Add(New CLS_FieldValues("FormaDePago", .FormaDePago, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("MetodoDePago", .MetodoDePago, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("MontoPago", .MontoPago, FieldType.Numeric))
-                    fields.Add(New CLS_FieldValues("LugarExpedicion", .LugarExpedicion, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("Observaciones1", .Observaciones1, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("Observaciones2", .Observaciones2, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("Observaciones3", .Observaciones3, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("Observaciones4", .Observaciones4, FieldType.Text))
-                    fields.Add(New CLS_FieldValues("Observaciones5", .Observaciones5, FieldType.Text))
+                    fields.Add(New CLS_FieldValues("FormaDePago", .FormaDePago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("MetodoDePago", .MetodoDePago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("MontoPago", .MontoPago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    fields.Add(New CLS_FieldValues("LugarExpedicion", .LugarExpedicion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("Observaciones1", .Observaciones1, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("Observaciones2", .Observaciones2, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("Observaciones3", .Observaciones3, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("Observaciones4", .Observaciones4, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    fields.Add(New CLS_FieldValues("Observaciones5", .Observaciones5, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
                     Dim clsmsbd As New CLS_MAESTRA
                     clsmsbd.ConnectionString = Me._samDatabasePath

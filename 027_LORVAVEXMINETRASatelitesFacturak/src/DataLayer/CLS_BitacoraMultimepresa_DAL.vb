@@ -63,14 +63,14 @@ Public Class CLS_BitacoraMultimepresa_DAL
 
                 ' CStr formats the date using the current culture. The DateTime field type tells
                 ' the book layer how to read this text back as a date.
-                ValuesHead.Add(New CLS_FieldValues("Fecha_Ejecucion", CStr(BitacoraMultiempresaInfo.FechaEjecucion), FieldType.DateTime))
-                ValuesHead.Add(New CLS_FieldValues("Fecha_Terminacion", CStr(BitacoraMultiempresaInfo.FechaTerminacion), FieldType.DateTime))
-                ValuesHead.Add(New CLS_FieldValues("fecha_inicio", CStr(BitacoraMultiempresaInfo.FechaInicio), FieldType.DateTime))
-                ValuesHead.Add(New CLS_FieldValues("fecha_fin", CStr(BitacoraMultiempresaInfo.FechaFin), FieldType.DateTime))
-                ValuesHead.Add(New CLS_FieldValues("RFC", BitacoraMultiempresaInfo.RFC, FieldType.String))
-                ValuesHead.Add(New CLS_FieldValues("Buscados", CStr(BitacoraMultiempresaInfo.NumBuscados), FieldType.Number))
-                ValuesHead.Add(New CLS_FieldValues("Error", CStr(BitacoraMultiempresaInfo.NumError), FieldType.Number))
-                ValuesHead.Add(New CLS_FieldValues("Importados", CStr(BitacoraMultiempresaInfo.NumImportados), FieldType.Number))
+                ValuesHead.Add(New CLS_FieldValues("Fecha_Ejecucion", CStr(BitacoraMultiempresaInfo.FechaEjecucion), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                ValuesHead.Add(New CLS_FieldValues("Fecha_Terminacion", CStr(BitacoraMultiempresaInfo.FechaTerminacion), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                ValuesHead.Add(New CLS_FieldValues("fecha_inicio", CStr(BitacoraMultiempresaInfo.FechaInicio), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                ValuesHead.Add(New CLS_FieldValues("fecha_fin", CStr(BitacoraMultiempresaInfo.FechaFin), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                ValuesHead.Add(New CLS_FieldValues("RFC", BitacoraMultiempresaInfo.RFC, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                ValuesHead.Add(New CLS_FieldValues("Buscados", CStr(BitacoraMultiempresaInfo.NumBuscados), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                ValuesHead.Add(New CLS_FieldValues("Error", CStr(BitacoraMultiempresaInfo.NumError), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                ValuesHead.Add(New CLS_FieldValues("Importados", CStr(BitacoraMultiempresaInfo.NumImportados), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
 
                 Dim BitacoraMultiempresaDet As Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info = Nothing
                 Values = New List(Of List(Of CLS_FieldValues))
@@ -78,13 +78,13 @@ Public Class CLS_BitacoraMultimepresa_DAL
                 ' throws, and the catch below rewraps that error.
                 For Each BitacoraMultiempresaDetalle As Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo In BitacoraMultiempresa.details
                     Dim ValuesDet As List(Of CLS_FieldValues) = New List(Of CLS_FieldValues)
-                    ValuesDet.Add(New CLS_FieldValues("UUID", BitacoraMultiempresaDetalle.UUID, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Fecha_Creacion", CStr(BitacoraMultiempresaDetalle.FechaCreacion), FieldType.DateTime))
-                    ValuesDet.Add(New CLS_FieldValues("Realizado_Por", BitacoraMultiempresaDetalle.RealizadoPor, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Archivo", BitacoraMultiempresaDetalle.Archivo, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Empresa", BitacoraMultiempresaDetalle.RFCEmpresa, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Mensaje", BitacoraMultiempresaDetalle.Mensaje, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Status", BitacoraMultiempresaDetalle.Status, FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("UUID", BitacoraMultiempresaDetalle.UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Fecha_Creacion", CStr(BitacoraMultiempresaDetalle.FechaCreacion), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                    ValuesDet.Add(New CLS_FieldValues("Realizado_Por", BitacoraMultiempresaDetalle.RealizadoPor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Archivo", BitacoraMultiempresaDetalle.Archivo, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Empresa", BitacoraMultiempresaDetalle.RFCEmpresa, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Mensaje", BitacoraMultiempresaDetalle.Mensaje, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Status", BitacoraMultiempresaDetalle.Status, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
                     Values.Add(ValuesDet)
                 Next
 
@@ -121,25 +121,25 @@ Public Class CLS_BitacoraMultimepresa_DAL
 
                 ' Unlike Insert, the update sends no Fecha_Terminacion value. Only the fields
                 ' listed here are passed to UpdateinBook.
-                ValuesHead.Add(New CLS_FieldValues("Fecha_Ejecucion", CStr(BitacoraMultiempresaInfo.FechaEjecucion), FieldType.DateTime))
-                ValuesHead.Add(New CLS_FieldValues("fecha_inicio", CStr(BitacoraMultiempresaInfo.FechaInicio), FieldType.DateTime))
-                ValuesHead.Add(New CLS_FieldValues("fecha_fin", CStr(BitacoraMultiempresaInfo.FechaFin), FieldType.DateTime))
-                ValuesHead.Add(New CLS_FieldValues("RFC", BitacoraMultiempresaInfo.RFC, FieldType.String))
-                ValuesHead.Add(New CLS_FieldValues("Buscados", CStr(BitacoraMultiempresaInfo.NumBuscados), FieldType.Number))
-                ValuesHead.Add(New CLS_FieldValues("Error", CStr(BitacoraMultiempresaInfo.NumError), FieldType.Number))
-                ValuesHead.Add(New CLS_FieldValues("Importados", CStr(BitacoraMultiempresaInfo.NumImportados), FieldType.Number))
+                ValuesHead.Add(New CLS_FieldValues("Fecha_Ejecucion", CStr(BitacoraMultiempresaInfo.FechaEjecucion), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                ValuesHead.Add(New CLS_FieldValues("fecha_inicio", CStr(BitacoraMultiempresaInfo.FechaInicio), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                ValuesHead.Add(New CLS_FieldValues("fecha_fin", CStr(BitacoraMultiempresaInfo.FechaFin), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                ValuesHead.Add(New CLS_FieldValues("RFC", BitacoraMultiempresaInfo.RFC, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                ValuesHead.Add(New CLS_FieldValues("Buscados", CStr(BitacoraMultiempresaInfo.NumBuscados), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                ValuesHead.Add(New CLS_FieldValues("Error", CStr(BitacoraMultiempresaInfo.NumError), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
+                ValuesHead.Add(New CLS_FieldValues("Importados", CStr(BitacoraMultiempresaInfo.NumImportados), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
 
                 Dim BitacoraMultiempresaDet As Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info = Nothing
                 Values = New List(Of List(Of CLS_FieldValues))
                 For Each BitacoraMultiempresaDetalle As Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo In BitacoraMultiempresa.details
                     Dim ValuesDet As List(Of CLS_FieldValues) = New List(Of CLS_FieldValues)
-                    ValuesDet.Add(New CLS_FieldValues("UUID", BitacoraMultiempresaDetalle.UUID, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Fecha_Creacion", CStr(BitacoraMultiempresaDetalle.FechaCreacion), FieldType.DateTime))
-                    ValuesDet.Add(New CLS_FieldValues("Realizado_Por", BitacoraMultiempresaDetalle.RealizadoPor, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Archivo", BitacoraMultiempresaDetalle.Archivo, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Empresa", BitacoraMultiempresaDetalle.RFCEmpresa, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Mensaje", BitacoraMultiempresaDetalle.Mensaje, FieldType.String))
-                    ValuesDet.Add(New CLS_FieldValues("Status", BitacoraMultiempresaDetalle.Status, FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("UUID", BitacoraMultiempresaDetalle.UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Fecha_Creacion", CStr(BitacoraMultiempresaDetalle.FechaCreacion), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateTime))
+                    ValuesDet.Add(New CLS_FieldValues("Realizado_Por", BitacoraMultiempresaDetalle.RealizadoPor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Archivo", BitacoraMultiempresaDetalle.Archivo, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Empresa", BitacoraMultiempresaDetalle.RFCEmpresa, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Mensaje", BitacoraMultiempresaDetalle.Mensaje, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
+                    ValuesDet.Add(New CLS_FieldValues("Status", BitacoraMultiempresaDetalle.Status, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String))
                     Values.Add(ValuesDet)
                 Next
 

@@ -10,6 +10,13 @@ Namespace eBOOK.DataLayer
     Public Enum FieldType
         ''' <summary>Kind 0: texts: the value is written as it comes; the names after it are the same kind under the names the callers use.</summary>
         Text = 0
+        Blob = Text
+        CODE = Text
+        Combo = Text
+        LORVAVEX_String = Text
+        MemoType = Text
+        TextoLibre = Text
+        kType_String = Text
         _STRING = Text
         Alfanumerico = Text
         alphanumeric = Text
@@ -70,6 +77,10 @@ Namespace eBOOK.DataLayer
         varchar = Text
         ''' <summary>Kind 1: numbers; the names after it are the same kind under the names the callers use.</summary>
         Number = 1
+        LORVAVEX_Integer = Number
+        BIGINT = Number
+        NumericoFijo = Number
+        kType_Numeric = Number
         Valores = Number
         _Money = Number
         _NUMERIC4 = Number
@@ -119,6 +130,8 @@ Namespace eBOOK.DataLayer
         TypeValue = Number
         ''' <summary>Kind 2: dates and times; the names after it are the same kind under the names the callers use.</summary>
         [Date] = 2
+        LORVAVEX_DateTime = [Date]
+        kType_Date = [Date]
         _DATE = [Date]
         btDate = [Date]
         Campo_Date = [Date]
@@ -148,6 +161,7 @@ Namespace eBOOK.DataLayer
         TypeDateTime = [Date]
         ''' <summary>Kind 3: yes/no values; the names after it are the same kind under the names the callers use.</summary>
         [Boolean] = 3
+        Tres_Estados = [Boolean]
         _Boolean = [Boolean]
         bit = [Boolean]
         BitType = [Boolean]

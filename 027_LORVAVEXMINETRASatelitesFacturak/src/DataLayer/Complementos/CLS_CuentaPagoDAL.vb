@@ -116,9 +116,9 @@ Namespace DataLayer.Complementos
 
             With CuentaPagoInfo
                 ' Clave is written only on insert. Update never changes it.
-                Fields.Add(New CLS_FieldValues(CLAVEField, .Clave, FieldType.StringType))
-                Fields.Add(New CLS_FieldValues(DESCRIPCIONField, .Descripcion, FieldType.MemoType))
-                Fields.Add(New CLS_FieldValues(CUENTA_CONTABLEField, .CuentaContable, FieldType.StringType))
+                Fields.Add(New CLS_FieldValues(CLAVEField, .Clave, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.StringType))
+                Fields.Add(New CLS_FieldValues(DESCRIPCIONField, .Descripcion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.MemoType))
+                Fields.Add(New CLS_FieldValues(CUENTA_CONTABLEField, .CuentaContable, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.StringType))
             End With
 
             Return Functions.InsertinBook(BookName, Fields, Nothing, ConnectionString)
@@ -128,8 +128,8 @@ Namespace DataLayer.Complementos
             Dim Fields As New List(Of CLS_FieldValues)
 
             With CuentaPagoInfo
-                Fields.Add(New CLS_FieldValues(DESCRIPCIONField, .Descripcion, FieldType.MemoType))
-                Fields.Add(New CLS_FieldValues(CUENTA_CONTABLEField, .CuentaContable, FieldType.StringType))
+                Fields.Add(New CLS_FieldValues(DESCRIPCIONField, .Descripcion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.MemoType))
+                Fields.Add(New CLS_FieldValues(CUENTA_CONTABLEField, .CuentaContable, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.StringType))
             End With
             ' The row to update is chosen by Id, not by Clave.
             Return Functions.UpdateinBook(BookName, Fields, Nothing, CuentaPagoInfo.Id, ConnectionString)

@@ -102,17 +102,17 @@ Namespace DataLayer.Interfaces
                         ' Flags are stored as the text "1" or "0" with a NUM type. This matches
                         ' the "= 1" test on read. The key is not sent, so the new row's key is
                         ' left to InsertinBook.
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.autostart, CType(IIf(.AutoStart, 1, 0), String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.closewhenfinish, CType(IIf(.CloseWhenFinish, 1, 0), String), FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.autostart, CType(IIf(.AutoStart, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.closewhenfinish, CType(IIf(.CloseWhenFinish, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
                         ' EmailForResults, ImportPath and ProcessedPath must not be Nothing, or
                         ' Trim throws. That error reaches the caller through the catch below.
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.emailforresults, .EmailForResults.Trim, FieldType.TXT))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.importpath, .ImportPath.Trim, FieldType.TXT))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.processedpath, .ProcessedPath.Trim, FieldType.TXT))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultemail, CType(IIf(.SendResultEmail, 1, 0), String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultstosuppliers, CType(IIf(.SendResultsToSuppliers, 1, 0), String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.ordenarprocesadospor, CType(.OrdenarProcesadosPor, String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.attachresultfile, CType(IIf(.AttachResultFile, 1, 0), String), FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.emailforresults, .EmailForResults.Trim, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.TXT))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.importpath, .ImportPath.Trim, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.TXT))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.processedpath, .ProcessedPath.Trim, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.TXT))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultemail, CType(IIf(.SendResultEmail, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultstosuppliers, CType(IIf(.SendResultsToSuppliers, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.ordenarprocesadospor, CType(.OrdenarProcesadosPor, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.attachresultfile, CType(IIf(.AttachResultFile, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
                         Return InsertinBook(m_BookNamePrefix, FieldValueList, Nothing)
                     End With
 
@@ -142,16 +142,16 @@ Namespace DataLayer.Interfaces
                         Dim FieldValueList As New List(Of CLS_FieldValues)
                         ' The key goes both in the field list and as the last argument. The caller
                         ' must set Id from a prior GetConfiguration or Insert.
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.primkey, CType(.Id, String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.autostart, CType(IIf(.AutoStart, 1, 0), String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.closewhenfinish, CType(IIf(.CloseWhenFinish, 1, 0), String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.emailforresults, .EmailForResults.Trim, FieldType.TXT))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.importpath, .ImportPath.Trim, FieldType.TXT))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.processedpath, .ProcessedPath.Trim, FieldType.TXT))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultemail, CType(IIf(.SendResultEmail, 1, 0), String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultstosuppliers, CType(IIf(.SendResultsToSuppliers, 1, 0), String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.ordenarprocesadospor, CType(.OrdenarProcesadosPor, String), FieldType.NUM))
-                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.attachresultfile, CType(IIf(.AttachResultFile, 1, 0), String), FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.primkey, CType(.Id, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.autostart, CType(IIf(.AutoStart, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.closewhenfinish, CType(IIf(.CloseWhenFinish, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.emailforresults, .EmailForResults.Trim, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.TXT))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.importpath, .ImportPath.Trim, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.TXT))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.processedpath, .ProcessedPath.Trim, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.TXT))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultemail, CType(IIf(.SendResultEmail, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.sendresultstosuppliers, CType(IIf(.SendResultsToSuppliers, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.ordenarprocesadospor, CType(.OrdenarProcesadosPor, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
+                        FieldValueList.Add(New CLS_FieldValues(CLS_InterfaseBetaConfigInfo.ColumnName.attachresultfile, CType(IIf(.AttachResultFile, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUM))
                         Return UpdateinBook(m_BookNamePrefix, FieldValueList, Nothing, .Id)
                     End With
                 Else
