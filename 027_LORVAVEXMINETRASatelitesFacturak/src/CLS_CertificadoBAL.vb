@@ -3,6 +3,8 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
 
 Public Class CLS_CertificadoBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const CertificadoSATFTP As String = "CertificadoSATFTP"
     Dim Fe As CLS_CertificadoDAO
     Public Const TemplateVersion As String = "4.0.8.3"
 

@@ -15,6 +15,13 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
 
 Partial Public Class CLS_OperacionBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const BookId As String = "BookId"
+    Private Const BuscarSucursal As String = "BuscarSucursal"
+    Private Const ComprobanteTipoDeComprobante As String = "ComprobanteTipoDeComprobante"
+    Private Const LicenseValidator As String = "LicenseValidator"
+    Private Const Signer As String = "Signer"
+    Private Const m_SeriesBookId As String = "m_SeriesBookId"
 
     ''' <summary>
     ''' Genera el CFD a partir de una OperacionInfo usando CFD3 de LORVAVEX

@@ -13,6 +13,9 @@ Imports LORVAVEX.Facturacion.Extractor.Pyme
 
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const LK_NO As String = "LK_NO"
+    Private Const LK_SI As String = "LK_SI"
 
 
     ''' <summary>

@@ -259,6 +259,10 @@ End Class
 
 Public Class CLS_ProductoDAO
 	Inherits CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ProductDAO
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const ConnectionString As String = "ConnectionString"
+    Private Const GetEntityObject As String = "GetEntityObject"
+    Private Const Insert As String = "Insert"
 
 	Public Overloads Shared Function GetProductosHelp() As Integer
 		Try

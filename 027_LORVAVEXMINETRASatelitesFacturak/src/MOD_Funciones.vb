@@ -9,6 +9,8 @@ Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects
 
 Public Module MOD_Funciones
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const WITH_UPDATE_CLAUSE As String = "WITH_UPDATE_CLAUSE"
 
     Public Function GetHeaderTableNameConcentrador(ByVal BookName As String, ByVal conString As String) As String
 

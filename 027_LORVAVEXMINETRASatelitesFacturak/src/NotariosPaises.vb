@@ -9,6 +9,8 @@ Imports LORVAVEX.MINETRA.PROCNASA.EntityObjects
 ''' help lookup. Every part is keyed by m_BookName.
 ''' </summary>
 Public Class NotariosPaises
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const FIELDSTRING As String = "FIELDSTRING"
     Private m_sversion As String = "3.2.0.6"
     Public m_BookName As String = "NOTARIOPAS"
 

@@ -5,6 +5,8 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 
 Public Class cceCodigosPostales
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const FinSearch As String = "FinSearch"
 
     Private miVersion As String = "1"
     Public m_BookName As String = "wwwcce.codigospostales.xlsx"

@@ -17,6 +17,21 @@ Namespace Business
     Partial Public Class CLS_AdditionalComponentsBAL
         Partial Public Class eProductSupplier
             Inherits eBook.BusinessLayer.DefaultBooks.CLS_ProductSupplier
+            ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+            Private Const KFiscalDefaultSubset As String = "KFiscalDefaultSubset"
+            Private Const KFiscalModuleAlias As String = "KFiscalModuleAlias"
+            Private Const KProductSupplierAppliedCurrencyCode As String = "KProductSupplierAppliedCurrencyCode"
+            Private Const KProductSupplierBookAlias As String = "KProductSupplierBookAlias"
+            Private Const KProductSupplierCode As String = "KProductSupplierCode"
+            Private Const KProductSupplierCurrencyCode As String = "KProductSupplierCurrencyCode"
+            Private Const KProductSupplierDescInt As String = "KProductSupplierDescInt"
+            Private Const KProductSupplierDescription As String = "KProductSupplierDescription"
+            Private Const KProductSupplierDocumentNumber As String = "KProductSupplierDocumentNumber"
+            Private Const KProductSupplierSupplierName As String = "KProductSupplierSupplierName"
+            Private Const KProductSupplierSupplierTaxId As String = "KProductSupplierSupplierTaxId"
+            Private Const KProductSupplierUnit As String = "KProductSupplierUnit"
+            Private Const KProductSupplierUnitPrice As String = "KProductSupplierUnitPrice"
+            Private Const KProductSupplierView As String = "KProductSupplierView"
 
 #Region "Set Default ProductSupplier Template"
 

@@ -24,6 +24,22 @@ Partial Public Class CLS_AdditionalComponentsBAL
 
     Partial Public Class eSupplier
         Inherits CLS_SupplierBAL
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const eSupplierGuardata As String = "eSupplierGuardata"
+        Private Const eSupplierTitle As String = "eSupplierTitle"
+        Private Const eSupplier_CP As String = "eSupplier_CP"
+        Private Const eSupplier_Ciudad As String = "eSupplier_Ciudad"
+        Private Const eSupplier_Colonia As String = "eSupplier_Colonia"
+        Private Const eSupplier_Direccion As String = "eSupplier_Direccion"
+        Private Const eSupplier_EXT As String = "eSupplier_EXT"
+        Private Const eSupplier_Estado As String = "eSupplier_Estado"
+        Private Const eSupplier_ID As String = "eSupplier_ID"
+        Private Const eSupplier_INT As String = "eSupplier_INT"
+        Private Const eSupplier_Municipio As String = "eSupplier_Municipio"
+        Private Const eSupplier_Nombre As String = "eSupplier_Nombre"
+        Private Const eSupplier_Pais As String = "eSupplier_Pais"
+        Private Const eSupplier_RAzonSocial As String = "eSupplier_RAzonSocial"
+        Private Const eSupplier_RFC As String = "eSupplier_RFC"
 
         ''' <summary>
         ''' Returns the subset stored under "eSupplier_Guardata_Subset", or creates it on first use.
@@ -421,6 +437,13 @@ Partial Public Class CLS_AdditionalComponentsBAL
 
     Partial Public Class eTrabajador
         Inherits CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const CTE_NOMBRE_LIBRO_CLIENTES As String = "CTE_NOMBRE_LIBRO_CLIENTES"
+        Private Const CTE_TABLE_CLIENTES As String = "CTE_TABLE_CLIENTES"
+        Private Const CTE_TABLE_TRABAJADORES As String = "CTE_TABLE_TRABAJADORES"
+        Private Const ctevVer2 As String = "ctevVer2"
+        Private Const ctevVer2_2 As String = "ctevVer2_2"
+        Private Const eTrabajadorTitle As String = "eTrabajadorTitle"
 
 
         Public Const eTrabajador_Guardata As String = "eTrabajador_Guardata_View"

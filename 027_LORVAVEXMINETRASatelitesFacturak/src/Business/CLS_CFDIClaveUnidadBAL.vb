@@ -8,6 +8,8 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Namespace Business
 
     Public Class CLS_CFDIClaveUnidadBAL
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const gc_urlSrvDatosMinetra As String = "gc_urlSrvDatosMinetra"
 
         Public Const m_Version As String = "4.4.6.0" 'Version actual de traking - @[VERSION_MINETRA] se busca para actualizar la versión sin tener que estar haciendo este log manualmente
         Public Const m_BookName As String = "CFDIClaveUnidad"

@@ -25,6 +25,8 @@ Namespace Business
 '''Tabla Coresponciente: CFDI_CodigoPostal
 '''</remarks>
 Public Class CLS_CFDICodigoPostal2BAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const CONST_CFDI_FOLDER As String = "CONST_CFDI_FOLDER"
 
 #Region "Declaraciones"
 

@@ -26,6 +26,8 @@ Namespace Business
 '''Tabla Coresponciente: CFDI_FormaPago
 '''</remarks>
 Public Class CLS_CFDIFormaPagoBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const CONST_CFDI_FOLDER As String = "CONST_CFDI_FOLDER"
 
 #Region "Declaraciones"
 

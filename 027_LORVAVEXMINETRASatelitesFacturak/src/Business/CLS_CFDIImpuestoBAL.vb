@@ -10,6 +10,21 @@ Namespace Business
 ''' Business rules for the CFDI tax catalog: lookup, book layout, loading and verification.
 ''' </summary>
 Public Class CLS_CFDIImpuestoBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const ALIAS_ESTADO_DESCARGA As String = "ALIAS_ESTADO_DESCARGA"
+    Private Const CFDI_IMPUESTO As String = "CFDI_IMPUESTO"
+    Private Const CFDI_IMPUESTO_FILE As String = "CFDI_IMPUESTO_FILE"
+    Private Const DESCRIPCION_ABRV As String = "DESCRIPCION_ABRV"
+    Private Const ENCABEZADO_ABVR As String = "ENCABEZADO_ABVR"
+    Private Const ESTADO_DESCARGA_NO_VIGENTE As String = "ESTADO_DESCARGA_NO_VIGENTE"
+    Private Const ESTADO_DESCARGA_VALUE As String = "ESTADO_DESCARGA_VALUE"
+    Private Const EXTERNAL As String = "EXTERNAL"
+    Private Const MSG_ERROR_VERIFICATE_BOOK_STRUCTURE As String = "MSG_ERROR_VERIFICATE_BOOK_STRUCTURE"
+    Private Const MX_FACTURAS_CatChat As String = "MX_FACTURAS_CatChat"
+    Private Const MX_FACTURAS_PROTOCOLO_HTTP As String = "MX_FACTURAS_PROTOCOLO_HTTP"
+    Private Const M_BOOK_NAME As String = "M_BOOK_NAME"
+    Private Const M_TEMPLATE_NAME As String = "M_TEMPLATE_NAME"
+    Private Const RETENCION As String = "RETENCION"
     Public Const m_Version As String = "4.4.5.9"
     Public Const m_BookName As String = "CFDIImpuesto"
 

@@ -14,6 +14,10 @@ Imports LORVAVEX.EVRERA.EntityObjects
 Namespace Business
 
 	Public Class CLS_CFDITipoComprobanteBAL
+	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    Private Const CFDITipoDocumento_2022 As String = "CFDITipoDocumento_2022"
+	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
+	    Private Const GetCatalogoTipoComprobanteXlsx As String = "GetCatalogoTipoComprobanteXlsx"
 
 
 		Public Const m_Version As String = "4.4.5.9"

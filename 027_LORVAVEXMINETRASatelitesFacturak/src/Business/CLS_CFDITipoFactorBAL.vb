@@ -16,6 +16,10 @@ Imports LORVAVEX.EVRERA.EntityObjects
 Namespace Business
 
 	Public Class CLS_CFDITipoFactorBAL
+	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    Private Const CFDITipoAyuda_2022 As String = "CFDITipoAyuda_2022"
+	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
+	    Private Const GetCatalogoTipoFactorXlsx As String = "GetCatalogoTipoFactorXlsx"
 		Public Const m_Version As String = "4.4.5.9"
 		Public Const m_BookName As String = "CFDITipoFactor"
 		Private mDAL As CLS_CFDITipoFactorDAL

@@ -15,6 +15,10 @@ Imports LORVAVEX.EVRERA.EntityObjects
 Namespace Business
 
 	Public Class CLS_CFDITipoRelacionBAL
+	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    Private Const CFDITipoDocumento_2022 As String = "CFDITipoDocumento_2022"
+	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
+	    Private Const GetCatalogoTipoRelacionXlsx As String = "GetCatalogoTipoRelacionXlsx"
 		Public Const m_Version As String = "4.4.5.9"
 		Public Const m_BookName As String = "CFDITipoRelacion"
 		Private mDAL As CLS_CFDITipoRelacionDAL

@@ -16,6 +16,9 @@ Namespace Business
 ''' catalog cache.
 ''' </summary>
 Public Class CLS_CCEColoniaBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const NASAMINETRA As String = "NASAMINETRA"
+    Private Const SECCION_ENCABEZADO As String = "SECCION_ENCABEZADO"
 
 #Region "CONSTANTES"
     ''' <summary>
@@ -283,6 +286,9 @@ End Class
 ''' embedded copy of the spreadsheet when the download fails.
 ''' </summary>
 Public Class CLS_CCEEstadoBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const NASAMINETRA As String = "NASAMINETRA"
+    Private Const SECCION_ENCABEZADO As String = "SECCION_ENCABEZADO"
 
 #Region "CONSTANTES"
     Public Const m_Version = "4.4.5.9"
@@ -515,6 +521,9 @@ End Class
 ''' key and description lengths.
 ''' </summary>
 Public Class CLS_CCEFraccionArancelariaBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const NASAMINETRA As String = "NASAMINETRA"
+    Private Const SECCION_ENCABEZADO As String = "SECCION_ENCABEZADO"
 
 #Region "CONSTANTES"
     Public Const m_Version = "4.4.5.9"

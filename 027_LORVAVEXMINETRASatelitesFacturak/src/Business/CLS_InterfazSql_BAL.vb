@@ -12,6 +12,8 @@ Namespace Business
 ''' carrying only the inner message.
 ''' </summary>
 Public Class CLS_InterfazSql_BAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const VentaRepacta As String = "VentaRepacta"
 
     'public class to internal data object
     Private bm As CLS_InterfazSql_DAL

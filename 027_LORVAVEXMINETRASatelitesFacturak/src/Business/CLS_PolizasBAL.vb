@@ -13,6 +13,25 @@ Namespace Business
 ''' name is stored yet.
 ''' </summary>
 Public Class CLS_PolizasBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const cDateFrom As String = "cDateFrom"
+    Private Const cDateto As String = "cDateto"
+    Private Const cFacturad As String = "cFacturad"
+    Private Const cFacturas As String = "cFacturas"
+    Private Const cFacturasPolizasfacturas As String = "cFacturasPolizasfacturas"
+    Private Const cFacturasPolizasfacturasproveedores As String = "cFacturasPolizasfacturasproveedores"
+    Private Const cFacturasPolizasnotasdecredito As String = "cFacturasPolizasnotasdecredito"
+    Private Const cNotasCredito As String = "cNotasCredito"
+    Private Const cOperatorMayorOIgualQue As String = "cOperatorMayorOIgualQue"
+    Private Const cProveedores As String = "cProveedores"
+    Private Const cProvider As String = "cProvider"
+    Private Const cProvisiones As String = "cProvisiones"
+    Private Const cReportePolizasfacturas As String = "cReportePolizasfacturas"
+    Private Const cReportePolizasfacturasproveedores As String = "cReportePolizasfacturasproveedores"
+    Private Const cReportePolizasnotasdecredito As String = "cReportePolizasnotasdecredito"
+    Private Const cReportesIBEliminable As String = "cReportesIBEliminable"
+    Private Const cSatelitesProgramName As String = "cSatelitesProgramName"
+    Private Const cTypeDate As String = "cTypeDate"
 
     ''' <summary>
     ''' Created in the constructor, so ConnectionString can be read or set as soon as the object

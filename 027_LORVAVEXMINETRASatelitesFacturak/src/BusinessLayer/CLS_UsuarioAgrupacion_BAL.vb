@@ -8,6 +8,9 @@ Namespace BusinessLayer
     ''' and describes the entry form used to capture that data.
     ''' </summary>
     Public Class CLS_UsuarioAgrupacion_BAL
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const MM_EXCEPTION As String = "MM_EXCEPTION"
+        Private Const M_EXCEPTION As String = "M_EXCEPTION"
         Dim dal As CLS_UsuarioAgrupacion_DAL
         ''' <summary>
         ''' Holds no value of its own. It reads and writes the DAL's connection string, which exists

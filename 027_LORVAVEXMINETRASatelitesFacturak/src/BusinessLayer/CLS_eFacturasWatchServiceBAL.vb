@@ -10,6 +10,11 @@ Namespace BusinessLayer
     ''' exchange files for later processing.
     ''' </summary>
     Public Class CLS_eFacturasWatchServiceBAL
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const FORMAT_TRANSFERENCIA_PATH As String = "FORMAT_TRANSFERENCIA_PATH"
+        Private Const FORMAT_TRANSFERENCIA_PATH_DETALLE As String = "FORMAT_TRANSFERENCIA_PATH_DETALLE"
+        Private Const _LOG_NAME_ As String = "LOG_NAME_"
+        Private Const _PRG_NAME_ As String = "PRG_NAME_"
         'Miembros privados
         Private WithEvents dr As New CLS_FileSystemWatcherBAL
         Private b As CLS_ConfiguracionInfo

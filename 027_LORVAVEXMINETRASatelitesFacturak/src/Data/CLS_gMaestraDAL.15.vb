@@ -10,6 +10,22 @@ Imports iTextSharp.text.pdf
 
 Namespace Data
     Partial Public Class CLS_gMaestraDAL
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const BOOK_DOCTOS As String = "BOOK_DOCTOS"
+        Private Const BOOK_PAGOS As String = "BOOK_PAGOS"
+        Private Const BOOK_PAGOS_TOTALES As String = "BOOK_PAGOS_TOTALES"
+        Private Const BookTimbradoEmitidos As String = "BookTimbradoEmitidos"
+        Private Const CONS_CFDI_RELACCIONADO As String = "CONS_CFDI_RELACCIONADO"
+        Private Const DBFACTURAK As String = "DBFACTURAK"
+        Private Const FieldPattern As String = "FieldPattern"
+        Private Const NOMBRE_LIBRO_GF_FACTURAS_GENERADAS As String = "NOMBRE_LIBRO_GF_FACTURAS_GENERADAS"
+        Private Const NOMBRE_LIBRO_GF_FACTURAS_GENERADAS_COMPROBANTES As String = "NOMBRE_LIBRO_GF_FACTURAS_GENERADAS_COMPROBANTES"
+        Private Const SatelliteProcnasa As String = "SatelliteProcnasa"
+        Private Const _PrefixComprobante As String = "PrefixComprobante"
+        Private Const _PrefixRelComprobante As String = "PrefixRelComprobante"
+        Private Const _PrefixRelMaestra As String = "PrefixRelMaestra"
+        Private Const _PrefixReporte_CentroCostos As String = "PrefixReporte_CentroCostos"
+        Private Const _PrefixTable As String = "PrefixTable"
 
         Private _bookConnectionString As String
         Private _Join As Integer

@@ -4,6 +4,13 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Namespace DataLayer
     Public Class CLS_AddendaTypeDAO
         Inherits CLS_BaseDataObject
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const Cte_Code As String = "Cte_Code"
+        Private Const Cte_Description As String = "Cte_Description"
+        Private Const Cte_Id As String = "Cte_Id"
+        Private Const Cte_Mask_And As String = "Cte_Mask_And"
+        Private Const Cte_Mask_And_String As String = "Cte_Mask_And_String"
+        Private Const Cte_ReturnExceptionMessage As String = "Cte_ReturnExceptionMessage"
         Public Const BookName As String = "efact_AddendaType"
 
         Public Function Insert(ByVal AddendaTypeInfo As CLS_AddendaTypeInfo) As Integer

@@ -7,6 +7,8 @@ Namespace DataLayer
 
     Partial Public Class CLS_InvoiceControlDAO
         Inherits CLS_BaseDataObject
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const CreateTableScript As String = "CreateTableScript"
 
         Public Const BookName As String = "dbInvoiceControl"
 

@@ -5,6 +5,17 @@ Imports LORVAVEX.EVRERA
 
 Namespace DataLayer
 Public Class CLS_SATTipoDeduccionDAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const SQL_BI As String = "SQL_BI"
+    Private Const SQL_CBI As String = "SQL_CBI"
+    Private Const SQL_CT As String = "SQL_CT"
+    Private Const SQL_I As String = "SQL_I"
+    Private Const SQL_IB As String = "SQL_IB"
+    Private Const SQL_IRH As String = "SQL_IRH"
+    Private Const SQL_IT As String = "SQL_IT"
+    Private Const SQL_S As String = "SQL_S"
+    Private Const SQL_U As String = "SQL_U"
+    Private Const SQL_UIT As String = "SQL_UIT"
     Private _ConnectionString As String
     Private TABLA_SAT As String = p("c2F0X2NfdGlwb19kZWR1Y2Npb24=")
     Public Property ConnectionString As String

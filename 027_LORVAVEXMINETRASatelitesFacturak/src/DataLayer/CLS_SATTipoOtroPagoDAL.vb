@@ -5,6 +5,15 @@ Imports LORVAVEX.EVRERA
 
 Namespace DataLayer
 Public Class CLS_SATTipoOtroPagoDAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const SQL_B As String = "SQL_B"
+    Private Const SQL_BIT As String = "SQL_BIT"
+    Private Const SQL_CRH As String = "SQL_CRH"
+    Private Const SQL_I As String = "SQL_I"
+    Private Const SQL_IRH As String = "SQL_IRH"
+    Private Const SQL_S As String = "SQL_S"
+    Private Const SQL_U As String = "SQL_U"
+    Private Const SQL_UIT As String = "SQL_UIT"
 
     Private TABLA_SAT As String = p("c2F0X2NfdGlwb19vdHJvX3BhZ28=")
 

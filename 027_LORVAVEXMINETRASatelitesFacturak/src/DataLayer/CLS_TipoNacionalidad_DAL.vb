@@ -8,6 +8,9 @@ Namespace DataLayer
     ''' Repositorio para la tabla de tipos de nacionalidades
 	''' </summary>
 	Public Class CLS_TipoNacionalidad_DAL
+	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    Private Const BackOfficeFields As String = "BackOfficeFields"
+	    Private Const VERY_STRICT_QUERIES As String = "VERY_STRICT_QUERIES"
 		''' <summary>
 		''' Nombre de la tabla de tipos de nacionalidades
 		''' </summary>

@@ -15,6 +15,9 @@ Imports System.Windows.Forms
 
 Namespace BusinessLayer.Interfaces
 Public Class CLS_GalbedexOnQBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const CFDIConsumoFinal As String = "CFDIConsumoFinal"
+    Private Const PAGO_EN_UNA_SOLA_EXIBICION As String = "PAGO_EN_UNA_SOLA_EXIBICION"
 
     Private GalbedexOnQDAO As DataLayer.Interfaces.CLS_GalbedexOnQDAO
     Private dtHeaders As DataTable

@@ -9,6 +9,8 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Interfaces
 Namespace BusinessLayer.Interfaces
 Public Class CLS_XMLNavisionBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const CRF_AÑOMES As String = "CRF_AÑOMES"
     Private _dao As CLS_XMLNavisionDAO
     Private _table As DataTable
     Public Const BookName As String = "NavisionCfg"

@@ -10,6 +10,9 @@ Namespace BusinessLayer.Interfase
 ''' </summary>
 Public Class CLS_InterfaseBAL
     Implements IFacturakFilesInterfase
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const CORE_ERROR_ENTITY As String = "CORE_ERROR_ENTITY"
+    Private Const ERROR_FOLDER_NAME As String = "ERROR_FOLDER_NAME"
     Private _Dao As CLS_InterfaseDAO
 
     ''' <summary>

@@ -22,6 +22,23 @@ Imports LORVAVEX.EVRERA.DataAccess
 Namespace BusinessLayer.Interfase
     Partial Public Class CLS_InterfaseGenericSQLBAL
         Implements IFacturakGenericSQLInterfase
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const CanceComproSAT As String = "CanceComproSAT"
+        Private Const CompYaCancelado As String = "CompYaCancelado"
+        Private Const Complemento_Pago As String = "Complemento_Pago"
+        Private Const ESTATUSIGNORADO As String = "ESTATUSIGNORADO"
+        Private Const ExisteBitacoraError As String = "ExisteBitacoraError"
+        Private Const GenericSQLConn As String = "GenericSQLConn"
+        Private Const MENSAJEPROYECTOPAGOSINEXISTE As String = "MENSAJEPROYECTOPAGOSINEXISTE"
+        Private Const MENSAJEPROYECTOSINFNOEXISTE As String = "MENSAJEPROYECTOSINFNOEXISTE"
+        Private Const NoCanceComprobaCore As String = "NoCanceComprobaCore"
+        Private Const NoCanceComprobaSAT As String = "NoCanceComprobaSAT"
+        Private Const NombreInterfase As String = "NombreInterfase"
+        Private Const NumeroControlIgnorado As String = "NumeroControlIgnorado"
+        Private Const REGISTRO_CONTABLE_CREACION As String = "REGISTRO_CONTABLE_CREACION"
+        Private Const REGISTRO_CONTABLE_VENTA As String = "REGISTRO_CONTABLE_VENTA"
+        Private Const SystemConnectionString As String = "SystemConnectionString"
+        Private Const VuelveCancelarSAT As String = "VuelveCancelarSAT"
 
         ''' <summary>
         ''' Runs without end. Each pass imports files, processes the pending invoice rows, then the

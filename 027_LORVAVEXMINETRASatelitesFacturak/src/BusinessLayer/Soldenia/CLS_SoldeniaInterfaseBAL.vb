@@ -15,6 +15,9 @@ Namespace BusinessLayer.Soldenia
     ''' </summary>
     Public Class CLS_SoldeniaInterfaseBAL
         Implements IFacturakFilesInterfase
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const cImpuesto_IEPS As String = "cImpuesto_IEPS"
+        Private Const cImpuesto_IVA As String = "cImpuesto_IVA"
         ''' <summary>
         ''' Shared by ProcessFacturas and AsignarSerieYFolio, and set only by ProcessFacturas.
         ''' </summary>

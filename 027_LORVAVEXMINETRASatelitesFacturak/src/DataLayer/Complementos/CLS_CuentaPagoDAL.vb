@@ -17,6 +17,11 @@ Namespace DataLayer.Complementos
     ''' name on each call rather than fixed in code, except in GetCuentaByDescripcion.
     ''' </summary>
     Public Class CLS_CuentaPagoDAL
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const CLAVEField As String = "CLAVEField"
+        Private Const CONSECUTIVOField As String = "CONSECUTIVOField"
+        Private Const CUENTA_CONTABLEField As String = "CUENTA_CONTABLEField"
+        Private Const DESCRIPCIONField As String = "DESCRIPCIONField"
         Public Const BookName As String = "RecepcionPagosCuenta"
         Public Property ConnectionString As String
         ''' <summary>

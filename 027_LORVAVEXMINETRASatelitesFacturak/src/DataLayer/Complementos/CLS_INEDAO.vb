@@ -11,6 +11,14 @@ Namespace DataLayer.Complementos
 ''' </summary>
 Public Class CLS_INEDAO
     Inherits CLS_BaseDataObject
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const AMBITOField As String = "AMBITOField"
+    Private Const CLAVEENTIDADField As String = "CLAVEENTIDADField"
+    Private Const CONSECUTIVOField As String = "CONSECUTIVOField"
+    Private Const IDCONTABILIDADField As String = "IDCONTABILIDADField"
+    Private Const TIPOCOMITEField As String = "TIPOCOMITEField"
+    Private Const TIPOPROCESOField As String = "TIPOPROCESOField"
+    Private Const VERSIONField As String = "VERSIONField"
 
 
     Public Shared ReadOnly Property BookName As String

@@ -9,6 +9,10 @@ Namespace DataLayer.Complementos
 ''' </summary>
 Public Class CLS_LeyendasFiscalesDAO
     Inherits CLS_BaseDataObject
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const DISPOSICION_FISCAL_Field As String = "DISPOSICION_FISCAL_Field"
+    Private Const LEYENDAField As String = "LEYENDAField"
+    Private Const NORMARFCField As String = "NORMARFCField"
 
     Public Shared ReadOnly Property BookName As String
         Get

@@ -10,6 +10,17 @@ Namespace DataLayer.Complementos
     Public Class CLS_VentaVehiculosDAO
 
         Inherits CLS_BaseDataObject
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const NAME_ATTRIBUTE_ADUANA As String = "NAME_ATTRIBUTE_ADUANA"
+        Private Const NAME_ATTRIBUTE_ADUANAFECHA As String = "NAME_ATTRIBUTE_ADUANAFECHA"
+        Private Const NAME_ATTRIBUTE_ADUANANUMERO As String = "NAME_ATTRIBUTE_ADUANANUMERO"
+        Private Const NAME_ATTRIBUTE_CLAVEVEHICULAR As String = "NAME_ATTRIBUTE_CLAVEVEHICULAR"
+        Private Const NAME_ATTRIBUTE_NIV As String = "NAME_ATTRIBUTE_NIV"
+        Private Const NAME_FIELD_ID As String = "NAME_FIELD_ID"
+        Private Const NAME_NODE_OPERACION_BOOK_ID As String = "NAME_NODE_OPERACION_BOOK_ID"
+        Private Const NAME_NODE_OPERACION_GENERIC_ID As String = "NAME_NODE_OPERACION_GENERIC_ID"
+        Private Const NAME_NODE_OPERACION_ID As String = "NAME_NODE_OPERACION_ID"
+        Private Const NAME_NODE_VERSION As String = "NAME_NODE_VERSION"
 
 #Region "Propiedades"
 

@@ -9,6 +9,42 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
 
 Namespace DataLayer.Interfaces
     Partial Public Class CLS_GenericSQLInterfaseDAO
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const COL_FACTURAKCONDIFONESPAGO As String = "COL_FACTURAKCONDIFONESPAGO"
+        Private Const COL_FACTURAKEMAIL As String = "COL_FACTURAKEMAIL"
+        Private Const COL_FACTURAKESTATUS As String = "COL_FACTURAKESTATUS"
+        Private Const COL_FACTURAKFECHA As String = "COL_FACTURAKFECHA"
+        Private Const COL_FACTURAKFOLIO_FISCAL As String = "COL_FACTURAKFOLIO_FISCAL"
+        Private Const COL_FACTURAKFORMAPAGO As String = "COL_FACTURAKFORMAPAGO"
+        Private Const COL_FACTURAKMETODOPAGO As String = "COL_FACTURAKMETODOPAGO"
+        Private Const COL_FACTURAKNUM_CONTROL As String = "COL_FACTURAKNUM_CONTROL"
+        Private Const COL_FACTURAKNUM_CTA_PAGO As String = "COL_FACTURAKNUM_CTA_PAGO"
+        Private Const COL_FACTURAKOBSERVACIONES_1 As String = "COL_FACTURAKOBSERVACIONES_1"
+        Private Const COL_FACTURAKOBSERVACIONES_2 As String = "COL_FACTURAKOBSERVACIONES_2"
+        Private Const COL_FACTURAKOBSERVACIONES_3 As String = "COL_FACTURAKOBSERVACIONES_3"
+        Private Const COL_FACTURAKSERIE As String = "COL_FACTURAKSERIE"
+        Private Const COL_FACTURAKSUCURSAL_ID As String = "COL_FACTURAKSUCURSAL_ID"
+        Private Const COL_ID As String = "COL_ID"
+        Private Const CURRENCY_MXN As String = "CURRENCY_MXN"
+        Private Const DATA_TRUE_CASE As String = "DATA_TRUE_CASE"
+        Private Const INT_FLD_FECHA As String = "INT_FLD_FECHA"
+        Private Const INT_FLD_INTERNO As String = "INT_FLD_INTERNO"
+        Private Const INT_FLD_RFC As String = "INT_FLD_RFC"
+        Private Const INT_FLD_SERIE As String = "INT_FLD_SERIE"
+        Private Const MONEDA_CLV_MXN As String = "MONEDA_CLV_MXN"
+        Private Const _FORMAT_DATE_SQL As String = "FORMAT_DATE_SQL"
+        Private Const cSQL_Add_Column_Update_Detalle As String = "cSQL_Add_Column_Update_Detalle"
+        Private Const cSQL_Add_Column_Update_Encabezado As String = "cSQL_Add_Column_Update_Encabezado"
+        Private Const cSQL_CREATE_TABLE_CATALOGOS As String = "cSQL_CREATE_TABLE_CATALOGOS"
+        Private Const cSQL_Create_FacturaRelacionados_SQLCommand As String = "cSQL_Create_FacturaRelacionados_SQLCommand"
+        Private Const cSQL_Update_CommaFields As String = "cSQL_Update_CommaFields"
+        Private Const cSQL_Update_CommaFieldsPagos As String = "cSQL_Update_CommaFieldsPagos"
+        Private Const cSQL_Update_Edicion1 As String = "cSQL_Update_Edicion1"
+        Private Const cSQL_Update_Edicion2 As String = "cSQL_Update_Edicion2"
+        Private Const cSQL_Update_Edicion3 As String = "cSQL_Update_Edicion3"
+        Private Const errLorvavexException As String = "errLorvavexException"
+        Private Const errSolicitudDescargaSQLNoEspecificada As String = "errSolicitudDescargaSQLNoEspecificada"
+        Private Const strErrSQLDataSourceNotValid As String = "strErrSQLDataSourceNotValid"
 
         Public Sub SimpleUpdate(ByVal idFacturaEncabezado As Integer)
             Try

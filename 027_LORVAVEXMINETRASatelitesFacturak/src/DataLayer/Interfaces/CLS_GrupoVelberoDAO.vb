@@ -12,6 +12,13 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Namespace DataLayer.Interfaces
     Partial Public Class CLS_GrupoVelberoDAO
         Inherits CLS_GenericSQLInterfaseDAO
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const FORMA_DE_PAGO_DEFAULT As String = "FORMA_DE_PAGO_DEFAULT"
+        Private Const INVOICEPREFIX As String = "INVOICEPREFIX"
+        Private Const LCH_01 As String = "LCH_01"
+        Private Const LCH_04 As String = "LCH_04"
+        Private Const NOTACREDITOPREFIX As String = "NOTACREDITOPREFIX"
+        Private Const SHORT_DATE_FOLDER_FORMAT_YYYY_MM_DD As String = "SHORT_DATE_FOLDER_FORMAT_YYYY_MM_DD"
         ''' <summary>
         ''' Imports every .xml file in the configured input directory. Other extensions are skipped
         ''' without any message. A failure in one file is reported and the loop moves on to the next

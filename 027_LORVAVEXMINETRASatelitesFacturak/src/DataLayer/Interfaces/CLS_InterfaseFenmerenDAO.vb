@@ -9,6 +9,11 @@ Namespace DataLayer.Interfaces
 
 Public Partial Class CLS_InterfaseFenmerenDAO
     Inherits CLS_GenericSQLInterfaseDAO
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const DOS_PTOS_SEPARATOR As String = "DOS_PTOS_SEPARATOR"
+    Private Const ERROR_GENERAL_DE_APLICACION As String = "ERROR_GENERAL_DE_APLICACION"
+    Private Const FMT_DSHORT As String = "FMT_DSHORT"
+    Private Const SUCURSAL_PREFIX_TMI As String = "SUCURSAL_PREFIX_TMI"
 
 
     ''' <summary>

@@ -6,6 +6,13 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Namespace DataLayer.Interfaces
 Partial Public Class CLS_ZalviTorDAO
     Inherits CLS_GenericSQLInterfaseDAO
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const _CSVFileExt As String = "CSVFileExt"
+    Private Const _CSVSeparator As String = "CSVSeparator"
+    Private Const _FORMAT_DATE_CF As String = "FORMAT_DATE_CF"
+    Private Const errLorvavexException As String = "errLorvavexException"
+    Private Const errSolicitudDescargaSQLTXTNoEncontrado As String = "errSolicitudDescargaSQLTXTNoEncontrado"
+    Private Const errSystemConfigNotFound As String = "errSystemConfigNotFound"
 
     ''' <summary>
     ''' Imports every .txt file in the input folder that has a .csv of the same name beside it: the

@@ -12,6 +12,17 @@ Namespace DataLayer.Soldenia
     ''' </summary>
     Public Class CLS_SoldeniaOperacionDAO
         Inherits CLS_OperacionDAO
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const CONST_HeaderFechaDocumento As String = "CONST_HeaderFechaDocumento"
+        Private Const CONST_HeaderFormaPago As String = "CONST_HeaderFormaPago"
+        Private Const CONST_HeaderIDCampo As String = "CONST_HeaderIDCampo"
+        Private Const CONST_HeaderMetodoPago As String = "CONST_HeaderMetodoPago"
+        Private Const CONST_IsGenerated As String = "CONST_IsGenerated"
+        Private Const CONST_OperacionSubtotal As String = "CONST_OperacionSubtotal"
+        Private Const CONST_OperacionTotalImporte As String = "CONST_OperacionTotalImporte"
+        Private Const CONST_OperacionTotalIva As String = "CONST_OperacionTotalIva"
+        Private Const CONST_Receptor_DomFisc_NumExt As String = "CONST_Receptor_DomFisc_NumExt"
+        Private Const CONST_Receptor_DomFisc_NumInt As String = "CONST_Receptor_DomFisc_NumInt"
 
         ''' <summary>
         ''' Builds one header field list and one field list per detail line, then hands them to

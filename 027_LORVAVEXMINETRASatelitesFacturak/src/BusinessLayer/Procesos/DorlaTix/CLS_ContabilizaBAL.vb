@@ -7,6 +7,13 @@ Imports LORVAVEX.EVRERA.Funciones
 Namespace BusinessLayer.Procesos.DorlaTix
 Public Class CLS_ContabilizaBAL
     Inherits Facturak.BusinessLayer.Procesos.CLS_ContabilizaBAL
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const ColNameXMLPolizaCapturaDocCancelado As String = "ColNameXMLPolizaCapturaDocCancelado"
+    Private Const ColNameXMLPolizaCapturaDocFacturado As String = "ColNameXMLPolizaCapturaDocFacturado"
+    Private Const CveProcesoCB_Contabilizada_Cancelacion As String = "CveProcesoCB_Contabilizada_Cancelacion"
+    Private Const CveProcesoCB_Contabilizada_NC As String = "CveProcesoCB_Contabilizada_NC"
+    Private Const Departamento_Pendiente As String = "Departamento_Pendiente"
+    Private Const StatusPoliza_Pendiente As String = "StatusPoliza_Pendiente"
 
 
     ''' <summary>
