@@ -1,0 +1,6 @@
+''' <summary>
+''' Names of the Facturak books; the first commit lacks their declarations, so each holds its own name.
+''' </summary>
+Public NotInheritable Class Facturak2
+    Public Const BookName As String = "BookName"
+End Class
