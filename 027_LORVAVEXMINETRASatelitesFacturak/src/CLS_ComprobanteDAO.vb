@@ -17,6 +17,8 @@ Partial Public Class CLS_ComprobanteDAO
         End Get
     End Property
     Private m_Transaction As CLS_SqlCommandWithTransaction
+    ''' <summary>The receipt entity whose column names (k_*) the queries read.</summary>
+    Private _CLS_ComprobanteInfo As CLS_ComprobanteInfo
     Public Property Transaction As CLS_SqlCommandWithTransaction
         Get
             Return m_Transaction

@@ -1,0 +1,90 @@
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
+    ''' <summary>
+    ''' Names and field types of the payment-complement books' fields; the first commit lacks their
+    ''' declarations, so each name holds itself and each type follows the kind of value it names.
+    ''' </summary>
+    Public NotInheritable Class multiBOOKS_HEADER_FIELDS
+        Public Const cadena As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const CadPago As String = "CadPago"
+        Public Const CertPago As String = "CertPago"
+        Public Const ComprobanteBookId As String = "ComprobanteBookId"
+        Public Const ComprobanteId As String = "ComprobanteId"
+        Public Const CtaBeneficiario As String = "CtaBeneficiario"
+        Public Const CtaOrdenante As String = "CtaOrdenante"
+        Public Const CuentaPago As String = "CuentaPago"
+        Public Const CuentaPago_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const FechaPago As String = "FechaPago"
+        Public Const FechaPago_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date
+        Public Const Folio As String = "Folio"
+        Public Const Folio_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const FormaDePagoP As String = "FormaDePagoP"
+        Public Const FormaDePagoP_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const GranTotal As String = "GranTotal"
+        Public Const GranTotal_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const GranTotalPago As String = "GranTotalPago"
+        Public Const GranTotalPago_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const IdDocumento As String = "IdDocumento"
+        Public Const IdDocumento_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const Importe As String = "Importe"
+        Public Const Importe_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const ImpPagado As String = "ImpPagado"
+        Public Const ImpPagado_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const ImpSaldoAnt As String = "ImpSaldoAnt"
+        Public Const ImpSaldoAnt_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const ImpSaldoInsoluto As String = "ImpSaldoInsoluto"
+        Public Const ImpSaldoInsoluto_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const Impuesto As String = "Impuesto"
+        Public Const Impuesto_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const IsGenerated As String = "IsGenerated"
+        Public Const IsGenerated_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const MetodoDePagoDR As String = "MetodoDePagoDR"
+        Public Const MetodoDePagoDR_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const MonedaDR As String = "MonedaDR"
+        Public Const MonedaDR_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const MonedaP As String = "MonedaP"
+        Public Const MonedaP_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const Monto As String = "Monto"
+        Public Const Monto_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const NoDeControl As String = "NoDeControl"
+        Public Const NomBancoOrdExt As String = "NomBancoOrdExt"
+        Public Const NUM_DOC As String = "NUM_DOC"
+        Public Const NUM_DOC_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const NumOperacion As String = "NumOperacion"
+        Public Const NumOperacion_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const NumParcialidad As String = "NumParcialidad"
+        Public Const NumParcialidad_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const OperacionBookId As String = "OperacionBookId"
+        Public Const OperacionBookId_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const OperacionId As String = "OperacionId"
+        Public Const OperacionId_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const PropinaAnt As String = "PropinaAnt"
+        Public Const PropinaAnt_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const PropinaInsoluto As String = "PropinaInsoluto"
+        Public Const PropinaInsoluto_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const PropinaPagada As String = "PropinaPagada"
+        Public Const PropinaPagada_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const RFC As String = "RFC"
+        Public Const RFC_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const RfcEmisorCtaBen As String = "RfcEmisorCtaBen"
+        Public Const RfcEmisorCtaOrd As String = "RfcEmisorCtaOrd"
+        Public Const SelloPago As String = "SelloPago"
+        Public Const Serie As String = "Serie"
+        Public Const Serie_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const TasaOCuota As String = "TasaOCuota"
+        Public Const TasaOCuota_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const TipoCadPago As String = "TipoCadPago"
+        Public Const TipoCambioDR As String = "TipoCambioDR"
+        Public Const TipoCambioDR_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const TipoCambioP As String = "TipoCambioP"
+        Public Const TipoCambioP_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const TipoFactor As String = "TipoFactor"
+        Public Const TipoFactor_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text
+        Public Const TotalImpuestosRetenidos As String = "TotalImpuestosRetenidos"
+        Public Const TotalImpuestosRetenidos_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const TotalImpuestosTrasladados As String = "TotalImpuestosTrasladados"
+        Public Const TotalImpuestosTrasladados_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const TotalPropina As String = "TotalPropina"
+        Public Const TotalPropina_FIELDTYPE As Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType = Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number
+        Public Const Version As String = "Version"
+    End Class
+End Namespace
