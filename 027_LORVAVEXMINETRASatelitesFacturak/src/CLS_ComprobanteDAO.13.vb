@@ -791,7 +791,7 @@ Partial Public Class CLS_ComprobanteDAO
           CheckFieldinTemplate(no, FieldType.Numero, colName, lines, referencia, 0)
 
           ' The column and procedure statements take this resolved table name, not BookName.
-          Dim tabla As String = (New DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}).GetHeaderTableName(BookName)
+          Dim tabla As String = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}).GetHeaderTableName(BookName)
 
           ' The column statement runs only when something is missing. The Notas cleanup and the
           ' three procedure rebuilds below still run on every call that gets this far.

@@ -70,7 +70,7 @@ Partial Public Class CLS_ComprobanteDAO
 
         Try
 
-            With New DataLayer.CLS_MAESTRA With {
+            With New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
                 }
                 lt_nombre_serv_tabla = .GetHeaderTableName(BookName.ToString.Trim)
@@ -99,7 +99,7 @@ Partial Public Class CLS_ComprobanteDAO
 
         Try
 
-            With New DataLayer.CLS_MAESTRA With {
+            With New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
                 }
                 Dim lt_SeriesFolio As String = String.Empty
@@ -271,7 +271,7 @@ Partial Public Class CLS_ComprobanteDAO
 
         Try
 
-            With New DataLayer.CLS_MAESTRA With {
+            With New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }
                 Header = .GetHeaderTableName(Factur_FACTTYPE.HEADER)
@@ -306,7 +306,7 @@ Partial Public Class CLS_ComprobanteDAO
 
         Try
 
-            Header = New DataLayer.CLS_MAESTRA With {
+            Header = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }.GetHeaderTableName(BookId)
 

@@ -169,7 +169,7 @@ Partial Public Class CLS_OperacionBAL
                             entidad.ClaveEntidad = entity.ClaveEntidad
                             entidad.Ambito = entity.Ambito
                             entidad.Contabilidad = New List(Of CFDLib.Entities.INEConstruccion.CLS_Contabilidad)
-                            For Each cont As EntityObjects.Complementos.CLS_Contabilidad In entity.Contabilidad
+                            For Each cont As Global.CFDLib.Entities.INEConstruccion.CLS_Contabilidad In entity.Contabilidad
                                 Dim contabilidad As New CFDLib.Entities.INEConstruccion.CLS_Contabilidad
                                 If IsDBNull(cont.IdContabilidad) = False Then
                                     contabilidad.IdContabilidad = cont.IdContabilidad

@@ -335,7 +335,7 @@ Partial Public Class CLS_OperacionBAL
                 ' An empty table makes Rows(0) throw, which the Catch rewraps. The totals are
                 ' always taken from the operation, not from the table.
                 If AddenWiv.AddendaBookId > 0 Then
-                    Dim dtAB As Data.DataTable = (New CLS_AddendaBAL() With {.ConnectionString = ConnectionString}).GetAddendaDocumentIdTable(AddenWiv.AddendaBookId, OperIx.Id, OperIx.BookId)
+                    Dim dtAB As System.Data.DataTable = (New CLS_AddendaBAL() With {.ConnectionString = ConnectionString}).GetAddendaDocumentIdTable(AddenWiv.AddendaBookId, OperIx.Id, OperIx.BookId)
 
                     cdet.documentStructureVersion = dtAB.Rows(0)("structureVersionCode").ToString
                     cdet.referenceIdentification = dtAB.Rows(0)("OrdenCompraReference").ToString

@@ -22,7 +22,7 @@ Partial Public Class CLS_OperacionDAO
             Dim _Row As DataRow
             ' The header table name comes from the book of the passed serie, so
             ' OperacionInfo.Serie must be set before calling.
-            _HeaderTableName = (New DataLayer.CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}).GetHeaderTableName(OperacionInfo.Serie.BookId)
+            _HeaderTableName = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}).GetHeaderTableName(OperacionInfo.Serie.BookId)
             ' The query requires every column read below to exist in the header table; a missing
             ' column makes the row lookup throw an ArgumentException, which is rethrown to the
             ' caller.

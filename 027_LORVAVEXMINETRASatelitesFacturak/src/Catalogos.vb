@@ -65,7 +65,7 @@ Public Class CLS_CompaniaDAO
         Dim oTable As DataTable = Nothing
 
         Try
-            Dim oBook As New DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}
+            Dim oBook As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}
             Dim Sql As String
             Dim TableName As String
 
@@ -87,7 +87,7 @@ Public Class CLS_CompaniaDAO
     End Function
 
     Public Function GetDocumentNumber() As Integer
-        Dim oBook As New DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
+        Dim oBook As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
         Dim Sql As String
         Dim TableName As String
         Dim result As Object

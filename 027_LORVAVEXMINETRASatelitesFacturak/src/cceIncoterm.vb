@@ -87,7 +87,7 @@ Public Class cceIncoterm
     ''' </summary>
     Public Function FillHelpBook() As Boolean
         Dim HelpBook As New CLS_BookDataset(Me.m_BookName)
-        Dim row As Data.DataRow
+        Dim row As System.Data.DataRow
         If HelpBook IsNot Nothing Then
             'recorrer todos los elementos
             If HelpBook.HeaderTable IsNot Nothing Then

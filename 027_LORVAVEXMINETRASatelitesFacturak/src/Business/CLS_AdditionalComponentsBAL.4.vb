@@ -233,9 +233,9 @@ Namespace Business
                                         ' file has a single issuer, so every row in the table
                                         ' carries the same tax ID. The value sits inside single
                                         ' quotes in the DataTable filter expression.
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = sqlEscape(ProductSupplierCode)
                                             RowData(KProductSupplierUnit) = sqlEscape(concepto.unidad)
                                             RowData(KProductSupplierDescription) = sqlEscape(concepto.descripcion)
@@ -279,9 +279,9 @@ Namespace Business
                                                                                                                       .RFCProveedor = ComprobanteXML.Emisor.Rfc})
 
                                     If prodList Is Nothing OrElse prodList.Count <= 0 Then
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & concepto.NoIdentificacion & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & concepto.NoIdentificacion & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = ProductSupplierCode
                                             RowData(KProductSupplierUnit) = concepto.Unidad
                                             RowData(KProductSupplierDescription) = concepto.Descripcion
@@ -334,9 +334,9 @@ Namespace Business
                                                                                                                       Transaction)
 
                                     If prodList Is Nothing OrElse prodList.Count <= 0 Then
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = sqlEscape(ProductSupplierCode)
                                             RowData(KProductSupplierUnit) = sqlEscape(concepto.unidad)
                                             RowData(KProductSupplierDescription) = sqlEscape(concepto.descripcion)
@@ -375,9 +375,9 @@ Namespace Business
                                                                                                                       Transaction)
 
                                     If prodList Is Nothing OrElse prodList.Count <= 0 Then
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.NoIdentificacion) & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.NoIdentificacion) & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = ProductSupplierCode
                                             RowData(KProductSupplierUnit) = concepto.Unidad
                                             RowData(KProductSupplierDescription) = concepto.Descripcion

@@ -235,7 +235,7 @@ Partial Public Class CLS_ReciboBAL
                                             ' element fragment so that DataSet.ReadXml can turn it
                                             ' into tables.
                                             Dim xmlReaderEmisor As New XmlTextReader(nodeEmisor.OuterXml, XmlNodeType.Element, Nothing)
-                                            Dim receptorDs As New Data.DataSet
+                                            Dim receptorDs As New System.Data.DataSet
                                             ' ReadXml infers a schema from the fragment. The
                                             ' element's attributes become string columns of
                                             ' Tables(0) in a single row, and nested child elements
@@ -243,7 +243,7 @@ Partial Public Class CLS_ReciboBAL
                                             ' nested data is looked up with Tables.Contains on
                                             ' this DataSet and not in dt.
                                             receptorDs.ReadXml(xmlReaderEmisor)
-                                            Dim dt As New Data.DataTable
+                                            Dim dt As New System.Data.DataTable
                                             ' An element that yields no inferred table leaves the
                                             ' new Emisor with only its default values.
                                             If receptorDs.Tables.Count > 0 Then
@@ -285,12 +285,12 @@ Partial Public Class CLS_ReciboBAL
                                             Dim nodeReceptor As XmlNode
                                             nodeReceptor = xmlElement.GetElementsByTagName(p.a(917048458)).Item(0)
                                             Dim xmlReaderReceptor As New XmlTextReader(nodeReceptor.OuterXml, XmlNodeType.Element, Nothing)
-                                            Dim receptorDs As New Data.DataSet
+                                            Dim receptorDs As New System.Data.DataSet
                                             ' Same schema inference as for the Emisor. Attributes
                                             ' land in Tables(0), and nested child elements such as
                                             ' p.a(917048421) become their own tables.
                                             receptorDs.ReadXml(xmlReaderReceptor)
-                                            Dim dt As New Data.DataTable
+                                            Dim dt As New System.Data.DataTable
                                             If receptorDs.Tables.Count > 0 Then
                                                 dt = receptorDs.Tables(0)
                                                 For Each rowRec As DataRow In dt.Rows

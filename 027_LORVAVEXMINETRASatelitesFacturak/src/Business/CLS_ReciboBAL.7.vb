@@ -238,7 +238,7 @@ Namespace Business
             Try
                 Dim bookDataset As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(BookName, p.a(917047189), Nothing, Me.c)
                 Dim nomina As CFDLib.Entities.NominaEntity = CreateNominaObject3_3(FileName)
-                Dim deduccionRow As Data.DataRow, percepcionRow As Data.DataRow
+                Dim deduccionRow As System.Data.DataRow, percepcionRow As System.Data.DataRow
 
                 If Not nomina.DeduccionesEntity Is Nothing Then
                     ' Count is checked only once DeduccionesEntity is known to be set.
@@ -297,7 +297,7 @@ Namespace Business
                     If nomina.HorasExtraEntity.Count > 0 Then
 
                         For Each horaExtra As CFDLib.Entities.HoraExtraEntity In nomina.HorasExtraEntity
-                            Dim horaExtraRow As Data.DataRow = bookDataset.HeaderTable.NewRow
+                            Dim horaExtraRow As System.Data.DataRow = bookDataset.HeaderTable.NewRow
                             horaExtraRow = a(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
                             ' Overtime rows use their own columns and leave the perception and
                             ' deduction columns to whatever the helper set.

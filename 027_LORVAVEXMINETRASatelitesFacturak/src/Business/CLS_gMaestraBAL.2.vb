@@ -160,7 +160,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetEntityObjectsbyMesAñoDt(Mes As String, Anio As Integer) As DataTable
         Try
-            Dim _auxbject As Data.DataTable
+            Dim _auxbject As System.Data.DataTable
             _auxbject = dd.GetEntityObjectsbyMesAñoDt(Mes, Anio)
 
             Return _auxbject
@@ -171,7 +171,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetEntityObjectsbyMesAñoDt(Mes As String, Anio As Integer, FieldName As CLS_gMaestraInfo.FieldNames) As DataTable
         Try
-            Dim _auxbject As Data.DataTable
+            Dim _auxbject As System.Data.DataTable
             _auxbject = gMaestraDAL.GetEntityObjectsbyMesAñoDt(Mes, Anio, FieldName)
 
             Return _auxbject

@@ -24,19 +24,19 @@ Namespace Business
             Dim Table As String = dc.GetHeaderTableName()
             Dim Id As Integer = 0
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
-            Dim rp As EntityObjects.CLS_ReportInfo
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             Dim sSQLStatement As String = String.Empty
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
 
 #Region "Configura encabezado del reporte"
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             rp = rb.GetReport(Reportes.ResumenMensual)
             ' A report with Id <= 0 is treated the same as a missing one, and a fresh object
             ' replaces it.
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = Reportes.ResumenMensual
@@ -49,10 +49,10 @@ Namespace Business
 #End Region
 
 #Region "Crear los filtros del reporte"
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
 
             'Filtro requerido año
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Anio"
                 .FilterPrompt = FilterPrompts.Año
@@ -62,7 +62,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro requerido mes
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Mes"
                 .FilterPrompt = FilterPrompts.Mes
@@ -72,7 +72,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Incluye Cancelados
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "MostrarCancelados"
                 .FilterPrompt = "Mostrar Cancelados"
@@ -82,7 +82,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Origen
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Origen"
                 .FilterPrompt = "Origen"
@@ -92,7 +92,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Iniciales
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Iniciales"
                 .FilterPrompt = "Iniciales del Usuario"
@@ -141,17 +141,17 @@ Namespace Business
             Dim Table As String = dc.GetHeaderTableName()
             Dim Id As Integer = 0
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
-            Dim rp As EntityObjects.CLS_ReportInfo
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             Dim sSQLStatement As String = String.Empty
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
 
 #Region "Configura encabezado del reporte"
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             rp = rb.GetReport(Reportes.ResumenAnual)
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = Reportes.ResumenAnual
@@ -162,10 +162,10 @@ Namespace Business
 #End Region
 
 #Region "Crear los filtros del reporte"
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
 
             'Filtro requerido año
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Anio"
                 .FilterPrompt = FilterPrompts.Año
@@ -176,7 +176,7 @@ Namespace Business
 
 
             'Filtro Origen
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Origen"
                 .FilterPrompt = "Origen"
@@ -186,7 +186,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Iniciales
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Iniciales"
                 .FilterPrompt = "Iniciales del Usuario"
@@ -229,17 +229,17 @@ Namespace Business
             Dim Table As String = dc.GetHeaderTableName()
             Dim Id As Integer = 0
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
-            Dim rp As EntityObjects.CLS_ReportInfo
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             Dim sSQLStatement As String = String.Empty
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
 
 #Region "Configura encabezado del reporte"
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             rp = rb.GetReport(Reportes.ResumenMensualCancelados)
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = Reportes.ResumenMensualCancelados
@@ -250,10 +250,10 @@ Namespace Business
 #End Region
 
 #Region "Crear los filtros del reporte"
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
 
             'Filtro requerido año
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Anio"
                 .FilterPrompt = FilterPrompts.Año
@@ -263,7 +263,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro requerido mes
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Mes"
                 .FilterPrompt = FilterPrompts.Mes
@@ -273,7 +273,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Origen
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Origen"
                 .FilterPrompt = "Origen"
@@ -283,7 +283,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Iniciales
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Iniciales"
                 .FilterPrompt = "Iniciales del Usuario"
@@ -400,20 +400,20 @@ Namespace Business
             sSQLStatement.AppendLine("WHERE gm.ControlPadre IS NOT NULL")
             sSQLStatement.AppendLine("AND p.Folio like '%@Num%'")
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             Dim strReporte As String
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             Dim SqlFinal As String = sSQLStatement.ToString()
 
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
 
             ' Only 0 selects the invoice variant, and every other Satellite value selects the
             ' payroll variant.
             strReporte = If(Satellite = 0, "Complemento de Pago", "Pago Fiscal")
-            Dim rp As EntityObjects.CLS_ReportInfo = rb.GetReport(strReporte)
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo = rb.GetReport(strReporte)
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = strReporte
@@ -422,8 +422,8 @@ Namespace Business
                 .SQLStatement = SqlFinal
             End With
 
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Num"
                 .FilterPrompt = "Folio"
@@ -465,18 +465,18 @@ Namespace Business
             Dim dc As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
             Dim Id As Integer = 0
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
-            Dim rp As EntityObjects.CLS_ReportInfo
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
 
             Dim sSQLStatement As String = gMaestraDAL.GetRecibosDuplicados(Satellite, FieldsMaestra, FieldsComprobante, FieldsRecibo)
 
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             Dim strReporte As String = If(Satellite = 0, Reportes.ComprobantesDuplicados, Reportes.NominasDuplicados)
             rp = rb.GetReport(strReporte)
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = strReporte
@@ -485,8 +485,8 @@ Namespace Business
                 .SQLStatement = sSQLStatement
             End With
 
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 ' The start and end dates are two separate required filters that together bound
                 ' the range.
@@ -498,7 +498,7 @@ Namespace Business
             End With
             Filters.Add(aFilterReport)
 
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "FechaFinal"
                 .FilterPrompt = "Fecha de Final"
@@ -529,18 +529,18 @@ Namespace Business
             Dim dc As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
             Dim Id As Integer = 0
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
-            Dim rp As EntityObjects.CLS_ReportInfo
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
 
             Dim sSQLStatement As String = gMaestraDAL.GetNominaExcel(Satellite, FieldsMaestra, FieldsComprobante, FieldsRecibo)
 
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             Dim strReporte As String = If(Satellite = 0, Reportes.GetFormatoDispBajas, Reportes.GetNominaExcel)
             rp = rb.GetReport(strReporte)
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = strReporte
@@ -549,8 +549,8 @@ Namespace Business
                 .SQLStatement = sSQLStatement
             End With
 
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 ' Both date filters are required, but they compare with Equal rather than Between.
                 .FilterName = "FechaInicial"
@@ -561,7 +561,7 @@ Namespace Business
             End With
             Filters.Add(aFilterReport)
 
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "FechaFinal"
                 .FilterPrompt = "Fecha de Final"
@@ -592,14 +592,14 @@ Namespace Business
             Dim dc As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
             Dim Id As Integer = 0
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
-            Dim rp As EntityObjects.CLS_ReportInfo
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
 
             Dim sSQLStatement As String = gMaestraDAL.GetPagosProveedoresClientes(Satellite, Origen, FieldsMaestra, FieldsPagosPago, FieldsDocumenRel)
 
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             Dim strReporte As String = String.Empty
             If Satellite = 0 Then
                 ' "G" is the only Origen value that selects the supplier report.
@@ -621,7 +621,7 @@ Namespace Business
             End If
             rp = rb.GetReport(strReporte)
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = strReporte
@@ -636,8 +636,8 @@ Namespace Business
                 .ActualizarPorChk = True
             End With
 
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Anio"
                 .FilterPrompt = FilterPrompts.Año
@@ -648,7 +648,7 @@ Namespace Business
             End With
             Filters.Add(aFilterReport)
 
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Mes"
                 .FilterPrompt = FilterPrompts.Mes
@@ -659,7 +659,7 @@ Namespace Business
             End With
             Filters.Add(aFilterReport)
 
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Origen"
                 .FilterPrompt = "Origen de Factura"
@@ -672,7 +672,7 @@ Namespace Business
             End With
             Filters.Add(aFilterReport)
 
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "sOrigen"
                 .FilterPrompt = "Central de Pagos"
@@ -712,17 +712,17 @@ Namespace Business
 
             Dim Id As Integer = 0
 
-            Dim rb As BusinessLayer.CLS_ReportBAL
-            Dim rp As EntityObjects.CLS_ReportInfo
+            Dim rb As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
+            Dim rp As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             Dim sSQLStatement As String = String.Empty
-            Dim Filters As List(Of EntityObjects.CLS_ReportQuestionInfo)
-            Dim aFilterReport As EntityObjects.CLS_ReportQuestionInfo
+            Dim Filters As List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
+            Dim aFilterReport As CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
 
 #Region "Configura encabezado del reporte"
-            rb = New BusinessLayer.CLS_ReportBAL
+            rb = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
             rp = rb.GetReport(Reportes.ResumenuAnualPagosG)
             If rp Is Nothing OrElse rp.Id <= 0 Then
-                rp = New EntityObjects.CLS_ReportInfo
+                rp = New CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
             End If
             With rp
                 .Name = Reportes.ResumenuAnualPagosG
@@ -734,10 +734,10 @@ Namespace Business
 
 
 #Region "Crear los filtros del reporte"
-            Filters = New List(Of EntityObjects.CLS_ReportQuestionInfo)
+            Filters = New List(Of CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo)
 
             'Filtro requerido año
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Anio"
                 .FilterPrompt = FilterPrompts.Año
@@ -748,7 +748,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Origen
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Origen"
                 .FilterPrompt = "Origen"
@@ -759,7 +759,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Iniciales
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "Iniciales"
                 .FilterPrompt = "Iniciales del Usuario"
@@ -770,7 +770,7 @@ Namespace Business
             Filters.Add(aFilterReport)
 
             'Filtro Serie Folio
-            aFilterReport = New EntityObjects.CLS_ReportQuestionInfo
+            aFilterReport = New CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo
             With aFilterReport
                 .FilterName = "sCriterio"
                 .FilterPrompt = "Selecciona Documentos con Sin Timbre o Sin Serie"

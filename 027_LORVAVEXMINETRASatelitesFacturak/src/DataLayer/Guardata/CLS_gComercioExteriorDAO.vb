@@ -342,7 +342,7 @@ Namespace DataLayer.Guardata
                 res.Receptor.Domicilio.CodigoPostal = IIf(Not IsDBNull(dt("CodigoPostal1")), dt("CodigoPostal1").ToString(), String.Empty)
 
                 'Destinatario del comercio exterior
-                res.Destinatario = New EntityObjects.Complementos.CLS_Destinatario()
+                res.Destinatario = New Global.CFDLib.Entities.ComercioExteriorConstruccion.CLS_Destinatario()
                 res.Destinatario.NumRegIdTrib = IIf(Not IsDBNull(dt("NumRegIdTrib3")), dt("NumRegIdTrib3").ToString(), String.Empty)
                 res.Destinatario.Rfc = IIf(Not IsDBNull(dt("rfc3")), dt("rfc3").ToString(), String.Empty)
                 res.Destinatario.Curp = IIf(Not IsDBNull(dt("Curp3")), dt("Curp3").ToString(), String.Empty)

@@ -39,8 +39,8 @@ Public Class CLS_InterfazDradaLinDAO
                             StoreProcToExecute = InterfazConfigDt.Rows(0)("STORE_PROC_PATH").ToString.Trim
 
                             MOD_Interfase.SetNewMensaje("Iniciando Proceso..." & Now.ToShortTimeString & vbCrLf)
-                            Using sqlc As New Data.SqlClient.SqlConnection(Me.ConnectionString)
-                                Using sqlCMD As New Data.SqlClient.SqlCommand(StoreProcToExecute, sqlc)
+                            Using sqlc As New System.Data.SqlClient.SqlConnection(Me.ConnectionString)
+                                Using sqlCMD As New System.Data.SqlClient.SqlCommand(StoreProcToExecute, sqlc)
                                     sqlc.Open()
                                     sqlCMD.CommandType = CommandType.StoredProcedure
                                     ' 360 seconds equals six minutes, in place of the 30-second

@@ -427,7 +427,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
     Public Function GetOrCreateReporteBitacoraDet() As Integer
         Dim ReportId As Integer = 0
 
-        Dim BitacoraDAL As New Satelites.Guardata.Core.DataLayer.Multiempresa.CLS_BitacoraMultimepresa_DAL
+        Dim BitacoraDAL As New Global.LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Guardata.Multiempresa.CLS_BitacoraMultimepresa_DAL
         ' This detail query gets no table-name substitution and comes from a new DAL, not the one
         ' set through ConnectionString.
         Dim ReportStatement As String = BitacoraDAL.GetQueryBitacoraByExecuteDet()
