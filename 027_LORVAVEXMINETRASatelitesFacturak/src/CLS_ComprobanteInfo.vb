@@ -1250,4 +1250,22 @@ Public Class CLS_ComprobanteInfo
     Public Const k_TotalEnLetras As String = "TotalEnLetras"
     Public Const k_UUID As String = "UUID"
     Public Const k_Version As String = "Version"
+    Public Const BookName As String = "BookName"
+    Public Const const_EmisorRFC As String = "const_EmisorRFC"
+    Public Const const_Folio As String = "const_Folio"
+    Public Const const_Serie As String = "const_Serie"
+    Public Const const_UUID As String = "const_UUID"
+    Public Enum eComprobanteType
+        Factura
+    End Enum
+    Public Enum ePSECFDI
+        Ecodex
+        EcomercioDigital
+        Edicom
+        ePlanning
+        FacturacionModerna
+        InvoiceOne
+        Konesh
+        SF
+    End Enum
 End Class

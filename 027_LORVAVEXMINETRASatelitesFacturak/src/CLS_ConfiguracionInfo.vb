@@ -582,4 +582,11 @@ Public Class CLS_ConfiguracionInfo
 
 #End Region
 
+    Public Property CodeMask As String = String.Empty
+    Public Enum eEncoding
+        ASCII
+        Predefinido
+        UTF7
+        UTF8
+    End Enum
 End Class

@@ -716,4 +716,50 @@ Public Class CLS_OperacionDetalleInfo
 
 #End Region
 
+    Public NotInheritable Class EnumFieldsDetail
+        Public NotInheritable Class Cantidad : Public Const Caption As String = "Cantidad" : End Class
+        Public NotInheritable Class ClaveGrupo : Public Const Caption As String = "ClaveGrupo" : End Class
+        Public NotInheritable Class Codigo : Public Const Caption As String = "Codigo" : End Class
+        Public NotInheritable Class Descripcion : Public Const Caption As String = "Descripcion" : End Class
+        Public NotInheritable Class DescripcionLarga : Public Const Caption As String = "DescripcionLarga" : End Class
+        Public NotInheritable Class DescuentoImporte : Public Const Caption As String = "DescuentoImporte" : End Class
+        Public NotInheritable Class DescuentoPorciento : Public Const Caption As String = "DescuentoPorciento" : End Class
+        Public NotInheritable Class ExcluirCfd : Public Const Caption As String = "ExcluirCfd" : End Class
+        Public NotInheritable Class ExcluirImpresion : Public Const Caption As String = "ExcluirImpresion" : End Class
+        Public NotInheritable Class ExtraNumerico1 : Public Const Caption As String = "ExtraNumerico1" : End Class
+        Public NotInheritable Class ExtraNumerico10 : Public Const Caption As String = "ExtraNumerico10" : End Class
+        Public NotInheritable Class ExtraNumerico2 : Public Const Caption As String = "ExtraNumerico2" : End Class
+        Public NotInheritable Class ExtraNumerico3 : Public Const Caption As String = "ExtraNumerico3" : End Class
+        Public NotInheritable Class ExtraNumerico4 : Public Const Caption As String = "ExtraNumerico4" : End Class
+        Public NotInheritable Class ExtraNumerico5 : Public Const Caption As String = "ExtraNumerico5" : End Class
+        Public NotInheritable Class ExtraNumerico6 : Public Const Caption As String = "ExtraNumerico6" : End Class
+        Public NotInheritable Class ExtraNumerico7 : Public Const Caption As String = "ExtraNumerico7" : End Class
+        Public NotInheritable Class ExtraNumerico8 : Public Const Caption As String = "ExtraNumerico8" : End Class
+        Public NotInheritable Class ExtraNumerico9 : Public Const Caption As String = "ExtraNumerico9" : End Class
+        Public NotInheritable Class IepsImporte : Public Const Caption As String = "IepsImporte" : End Class
+        Public NotInheritable Class IepsPorcentaje : Public Const Caption As String = "IepsPorcentaje" : End Class
+        Public NotInheritable Class Importe : Public Const Caption As String = "Importe" : End Class
+        Public NotInheritable Class IvaImporte : Public Const Caption As String = "IvaImporte" : End Class
+        Public NotInheritable Class IvaPorciento : Public Const Caption As String = "IvaPorciento" : End Class
+        Public NotInheritable Class Laboratorio : Public Const Caption As String = "Laboratorio" : End Class
+        Public NotInheritable Class MargenFarmacia : Public Const Caption As String = "MargenFarmacia" : End Class
+        Public NotInheritable Class Obsequio : Public Const Caption As String = "Obsequio" : End Class
+        Public NotInheritable Class Observaciones : Public Const Caption As String = "Observaciones" : End Class
+        Public NotInheritable Class Observaciones10 : Public Const Caption As String = "Observaciones10" : End Class
+        Public NotInheritable Class Observaciones2 : Public Const Caption As String = "Observaciones2" : End Class
+        Public NotInheritable Class Observaciones3 : Public Const Caption As String = "Observaciones3" : End Class
+        Public NotInheritable Class Observaciones4 : Public Const Caption As String = "Observaciones4" : End Class
+        Public NotInheritable Class Observaciones5 : Public Const Caption As String = "Observaciones5" : End Class
+        Public NotInheritable Class Observaciones6 : Public Const Caption As String = "Observaciones6" : End Class
+        Public NotInheritable Class Observaciones7 : Public Const Caption As String = "Observaciones7" : End Class
+        Public NotInheritable Class Observaciones8 : Public Const Caption As String = "Observaciones8" : End Class
+        Public NotInheritable Class Observaciones9 : Public Const Caption As String = "Observaciones9" : End Class
+        Public NotInheritable Class PrecioDescuento : Public Const Caption As String = "PrecioDescuento" : End Class
+        Public NotInheritable Class PrecioOferta : Public Const Caption As String = "PrecioOferta" : End Class
+        Public NotInheritable Class PrecioPublico : Public Const Caption As String = "PrecioPublico" : End Class
+        Public NotInheritable Class PrecioUnitario : Public Const Caption As String = "PrecioUnitario" : End Class
+        Public NotInheritable Class Prov : Public Const Caption As String = "Prov" : End Class
+        Public NotInheritable Class Ubicacion : Public Const Caption As String = "Ubicacion" : End Class
+        Public NotInheritable Class Unidad : Public Const Caption As String = "Unidad" : End Class
+    End Class
 End Class

@@ -552,5 +552,20 @@ Public Class CLS_gMaestraInfo
 
 #End Region
 
+    Public Enum ColumnasGMaestra
+        Folio_Comprobante
+        Folio_Maestra
+        FolioS_Comprobante
+    End Enum
+    Public Enum FechasBuscar
+        Emision
+    End Enum
+    Public Enum TableFolios
+        GMAESTRA
+        GMCOMPROBANTE
+        GMCOMPROBANTEDETALLE
+        GMETEMPORAL
+        GMRECIBO
+    End Enum
 End Class
 End Namespace

@@ -170,6 +170,18 @@ Namespace EntityObjects
             End Set
         End Property
 
+        Public Const CONST_Calle As String = "CONST_Calle"
+        Public Const CONST_CodigoPostal As String = "CONST_CodigoPostal"
+        Public Const CONST_Colonia As String = "CONST_Colonia"
+        Public Const CONST_Estado As String = "CONST_Estado"
+        Public Const CONST_ID As String = "CONST_ID"
+        Public Const CONST_Localidad As String = "CONST_Localidad"
+        Public Const CONST_Municipio As String = "CONST_Municipio"
+        Public Const CONST_NoExterior As String = "CONST_NoExterior"
+        Public Const CONST_NoInterior As String = "CONST_NoInterior"
+        Public Const CONST_Pais As String = "CONST_Pais"
+        Public Const CONST_Referencia As String = "CONST_Referencia"
+        Public Const CONST_TipoInmueble As String = "CONST_TipoInmueble"
     End Class
 
 End Namespace

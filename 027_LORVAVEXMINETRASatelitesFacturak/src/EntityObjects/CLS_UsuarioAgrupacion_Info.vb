@@ -52,5 +52,9 @@ Namespace EntityObjects
 			End Set
 		End Property
 
+	    Public Const m_BookPrefix As String = "m_BookPrefix"
+	    Public Const m_FieldName_IdAgrupacion As String = "m_FieldName_IdAgrupacion"
+	    Public Const m_FieldName_IdUsuario As String = "m_FieldName_IdUsuario"
+	    Public Const m_FieldName_nombreAgrupacion As String = "m_FieldName_nombreAgrupacion"
 	End Class
 End Namespace

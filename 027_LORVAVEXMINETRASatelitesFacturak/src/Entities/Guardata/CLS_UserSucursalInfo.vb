@@ -13,5 +13,8 @@ Namespace Entities.Guardata
         ''' </summary>
         Public Property Usuario As String = String.Empty
         Public Property Sucursal As String = String.Empty
+        Public Const m_FieldName_Id As String = "m_FieldName_Id"
+        Public Const m_FieldName_Sucursal As String = "m_FieldName_Sucursal"
+        Public Const m_FieldName_Usuario As String = "m_FieldName_Usuario"
     End Class
 End Namespace

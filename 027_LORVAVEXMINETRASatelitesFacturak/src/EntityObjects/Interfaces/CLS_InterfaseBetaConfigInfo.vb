@@ -211,5 +211,17 @@ Public Class CLS_InterfaseBetaConfigInfo
         Public Const AttachResultFile As String = "AttachResultFile"
     End Class
 
+    Public NotInheritable Class ColumnName
+        Public Const attachresultfile As String = "attachresultfile"
+        Public Const autostart As String = "autostart"
+        Public Const closewhenfinish As String = "closewhenfinish"
+        Public Const emailforresults As String = "emailforresults"
+        Public Const importpath As String = "importpath"
+        Public Const ordenarprocesadospor As String = "ordenarprocesadospor"
+        Public Const primkey As String = "primkey"
+        Public Const processedpath As String = "processedpath"
+        Public Const sendresultemail As String = "sendresultemail"
+        Public Const sendresultstosuppliers As String = "sendresultstosuppliers"
+    End Class
 End Class
 End Namespace

@@ -20,6 +20,43 @@ Namespace eBook.EntityObjects.Facturak
             Version_2_2_CFD_2012 = 2
             Version_3_2_CFDI_PAC_2012 = 3
             Version_3_3_CFDI_PAC_2017 = 4
+            ' The names the callers use for the same versions, and version 4.0.
+            Cfdv2 = Version_2_CFD_2010
+            Cfdv20 = Version_2_CFD_2010
+            CFD_2 = Version_2_CFD_2010
+            v10 = Version_2_CFD_2010
+            v11 = Version_2_CFD_2010
+            Anexo_20 = Version_2_CFD_2010
+            AnexoVigesimo = Version_2_CFD_2010
+            CFD_3 = Version_3_CFDI_PAC
+            Cfdv30 = Version_3_CFDI_PAC
+            CFDI_V3 = Version_3_CFDI_PAC
+            ver3 = Version_3_CFDI_PAC
+            Version31 = Version_3_CFDI_PAC
+            v22 = Version_2_2_CFD_2012
+            FoliosLorvavex = Version_2_2_CFD_2012
+            V32 = Version_3_2_CFDI_PAC_2012
+            Version32 = Version_3_2_CFDI_PAC_2012
+            SAT2013 = Version_3_2_CFDI_PAC_2012
+            Unificado = Version_3_2_CFDI_PAC_2012
+            V33 = Version_3_3_CFDI_PAC_2017
+            Version33 = Version_3_3_CFDI_PAC_2017
+            CFD_33 = Version_3_3_CFDI_PAC_2017
+            CFDV33 = Version_3_3_CFDI_PAC_2017
+            CFDI_V3_3 = Version_3_3_CFDI_PAC_2017
+            v3_3 = Version_3_3_CFDI_PAC_2017
+            ver3_3 = Version_3_3_CFDI_PAC_2017
+            eVersion33 = Version_3_3_CFDI_PAC_2017
+            F_3_3 = Version_3_3_CFDI_PAC_2017
+            Version33RVOE = Version_3_3_CFDI_PAC_2017
+            VPagosCFDI = Version_3_3_CFDI_PAC_2017
+            CFD33 = Version_3_3_CFDI_PAC_2017
+            CFDI_3_3 = Version_3_3_CFDI_PAC_2017
+            Version_4_0_CFDI_PAC_2022 = 5
+            CFDI40 = Version_4_0_CFDI_PAC_2022
+            CFDI_4_0 = Version_4_0_CFDI_PAC_2022
+            CFDI_V4 = Version_4_0_CFDI_PAC_2022
+            Ver40 = Version_4_0_CFDI_PAC_2022
         End Enum
 
         Public Enum ePSECFDI
@@ -31,12 +68,44 @@ Namespace eBook.EntityObjects.Facturak
             FacturaInteligente = 5
             FactureHoy = 6
             InvoiceOne = 7
+            ' The names the callers use for the same PACs, and the PACs the first commit's enumeration lacks.
+            EdicomFac = Edicom
+            EdicomInvoiceV4 = Edicom
+            CFDI_Edicom = Edicom
+            Solución_Factible = SolucionFactible
+            FacturaHoy = FactureHoy
+            FacturaHoyVS = FactureHoy
+            Facture = FactureHoy
+            FacturaOne = InvoiceOne
+            InvoiceOneV4_ComercioDigital = InvoiceOne
+            NoDefinido = 8
+            Finkok = 9
+            SmartWeb = 10
+            ConectaCFDI = 11
+            DOKUKI = 12
+            MINETRA = 13
+            PROFACT = 14
+            STORMSOFT = 15
+            TecnoCFD = 16
+            ADD = 17
+            CFDI_AgentePAC = 18
+            CFDI_BuzonTributFiscal = 19
+            CFDI_FolPrivados = 20
+            CFDI_FormasDigitales = 21
+            CFDI_Gecovisa = 22
+            CFDI_Grupo_DECICO = 23
+            CFDI_Profesional_MisCuentas = 24
+            CFDI_ServiciosAdmonCFD = 25
         End Enum
 
         Public Enum eTipoClientePago
             DefaultC = 0
             OASIS = 1
             HoteleroGenerico = 2
+            ' Kinds the callers name that the first commit's enumeration lacks.
+            NoAplica = 3
+            PagoNormal = 4
+            SinPagos = 5
         End Enum
 
         Public Enum eImportProcessPrefacturas
@@ -51,6 +120,11 @@ Namespace eBook.EntityObjects.Facturak
             RazonSocial = 1
             AñoMes = 2
             Año = 3
+            ' The names the callers use for the same orders, and orders the first commit's enumeration lacks.
+            Nombre_del_Cliente = RazonSocial
+            Fecha = 4
+            Fecha_x_Rfc_x_Serie = 5
+            Serie_Folio = 6
         End Enum
 
         Public Enum eCxC_IdProcesoDeContabilizacion
@@ -62,6 +136,8 @@ Namespace eBook.EntityObjects.Facturak
         Public Enum eFeedBackProcessValNet
             None = 0
             ValidaNet_To_MsDynamicsGP = 1
+            ' The name the callers use for the same process.
+            Si = ValidaNet_To_MsDynamicsGP
         End Enum
 
         ''' <summary>
@@ -247,5 +323,8 @@ Namespace eBook.EntityObjects.Facturak
 #End Region
 
 
+        Public Property IdGuardataProject As Integer
+        Public Property IsAutomaticSending2Guardata As Boolean
+        Public Property EstadoDeCuentaCombustible As Boolean
     End Class
 End Namespace
