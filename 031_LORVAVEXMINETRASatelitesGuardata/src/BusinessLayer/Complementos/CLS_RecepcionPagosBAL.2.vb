@@ -84,7 +84,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                 End If
 
                 'TIMBRAR EL PAGO
-                Dim ProgNam As String = My.Application.Info.Title
+                Dim ProgNam As String = Facturak.My.Application.Info.Title
                 current = New CLS_ButtonInfo
                 With current
                     .IdConfiguracion = IntegradorId

@@ -35,27 +35,27 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                 Select Case btnIcon
                     Case "BtnTimbRet"
-                        btnImage = My.Resources.Resources.Documents_Check
+                        btnImage = Facturak.My.Resources.Resources.Documents_Check
                     Case "BtnVerXML"
-                        btnImage = My.Resources.Resources.XML_Data_2
+                        btnImage = Facturak.My.Resources.Resources.XML_Data_2
                     Case "BtnCancelRet"
-                        btnImage = My.Resources.Resources.Documents_Delete
+                        btnImage = Facturak.My.Resources.Resources.Documents_Delete
                     Case "BtnExpXML"
-                        btnImage = My.Resources.Resources.ExportXML
+                        btnImage = Facturak.My.Resources.Resources.ExportXML
                     Case "BtnExpPDF"
-                        btnImage = My.Resources.Resources.PDF
+                        btnImage = Facturak.My.Resources.Resources.PDF
                     Case "BtnVerRPT"
-                        btnImage = My.Resources.Resources.Documents_Search
+                        btnImage = Facturak.My.Resources.Resources.Documents_Search
                     Case "BtnEnvio"
-                        btnImage = My.Resources.Resources.email_templates
+                        btnImage = Facturak.My.Resources.Resources.email_templates
                     Case "BtnTimbrado"
-                        btnImage = My.Resources.Resources.Barcode_Progress
+                        btnImage = Facturak.My.Resources.Resources.Barcode_Progress
                     Case "BtnImport2Guardata"
-                        btnImage = My.Resources.Resources.guardata_02
+                        btnImage = Facturak.My.Resources.Resources.guardata_02
                     Case "BtnSuprimirPago"
-                        btnImage = My.Resources.Resources.Symbol_Delete
+                        btnImage = Facturak.My.Resources.Resources.Symbol_Delete
                     Case "RPT"
-                        btnImage = My.Resources.Resources.RPT
+                        btnImage = Facturak.My.Resources.Resources.RPT
                     ' Callers must check for an empty string rather than Nothing to detect an
                     ' unmapped name.
                     Case Else

@@ -616,7 +616,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
     ''' <summary>
     ''' The caller's AssemblyName is passed to CLS_BookStructure, while BookInfo.ModuleName comes
-    ''' from My.Resources.AssemblyName. The two values are independent of each other.
+    ''' from Facturak.My.Resources.AssemblyName. The two values are independent of each other.
     ''' </summary>
     Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
         Dim BookStructure As CLS_BookStructure = Nothing
@@ -627,7 +627,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 .Description = "Complemento RecepcionPagos"
                 .IsForModule = True
                 .Name = _BookName
-                .ModuleName = My.Resources.AssemblyName
+                .ModuleName = Facturak.My.Resources.AssemblyName
             End With
             Template = New CLS_Template
             With Template

@@ -126,7 +126,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 					' ModuleName comes from the project resource, not from the AssemblyName
 					' argument. That argument only reaches the CLS_BookStructure constructor, so
 					' the two can differ.
-					.ModuleName = My.Resources.AssemblyName
+					.ModuleName = Facturak.My.Resources.AssemblyName
 				End With
 
 				Dim o_Template As New CLS_Template
@@ -613,7 +613,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 					' As in GetBookStructure2, ModuleName is taken from the project resource,
 					' while the AssemblyName argument goes only to the CLS_BookStructure
 					' constructor.
-					.ModuleName = My.Resources.AssemblyName
+					.ModuleName = Facturak.My.Resources.AssemblyName
 				End With
 
 				Dim o_Template As New CLS_Template

@@ -2619,5 +2619,1073 @@ Namespace My.Resources
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
+        '''<summary>
+        '''  The resources that the library's code reads and this list lacked.
+        '''</summary>
+        
+        Friend ReadOnly Property CCEEstado() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("CCEEstado", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CCEFraccionArancelaria() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("CCEFraccionArancelaria", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CERTIFICATEDB_SSCSCRIPT() As String
+            Get
+                Return ResourceManager.GetString("CERTIFICATEDB_SSCSCRIPT", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CFDNameSpace() As String
+            Get
+                Return ResourceManager.GetString("CFDNameSpace", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CLS_GMaestraBAL_ImportMultigMaestraError() As String
+            Get
+                Return ResourceManager.GetString("CLS_GMaestraBAL_ImportMultigMaestraError", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CODIGOS_POSTALES() As String
+            Get
+                Return ResourceManager.GetString("CODIGOS_POSTALES", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXAIU() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXAIU", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXCADENAORIGINAL() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXCADENAORIGINAL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXCADENASELLOCERTIFICADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXCADENASELLOCERTIFICADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXCOMPROBANTE() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXCOMPROBANTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXDBLQUOTE() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXDBLQUOTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXDUPLICATECHECK() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXDUPLICATECHECK", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXERRORLOG() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXERRORLOG", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXERRORMESSAGE() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXERRORMESSAGE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXERROR_MESSAGEX() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXERROR_MESSAGEX", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXFECHA() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXFECHA", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXFECHAANULACION() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXFECHAANULACION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXFECHAPREAPROBACIONCOLE() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXFECHAPREAPROBACIONCOLE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXNOTAS() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXNOTAS", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXNUMAPROBACIONIMPRESION() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXNUMAPROBACIONIMPRESION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXNUMERO() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXNUMERO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXNUMEROCOMPROBANTE() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXNUMEROCOMPROBANTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXNUMERODOOZ() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXNUMERODOOZ", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXORIGINAL() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXORIGINAL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXPEMAILTRASLADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXPEMAILTRASLADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXPENDIENTE() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXPENDIENTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXPMOTIVOTRASLADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXPMOTIVOTRASLADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXRUCDESCAZADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXRUCDESCAZADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXSERIE() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXSERIE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_AUXSINGLEVAR() As String
+            Get
+                Return ResourceManager.GetString("CONST_AUXSINGLEVAR", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTAIU() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTAIU", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTAIU16OR18() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTAIU16OR18", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTAIUI() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTAIUI", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTAIUU() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTAIUU", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTANULADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTANULADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTBANDERA() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTBANDERA", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTCADENAORIGINAL() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTCADENAORIGINAL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTCADENASELLOCERTIFICADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTCADENASELLOCERTIFICADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTCODIGOFISCAL() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTCODIGOFISCAL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTCOMPROBANTE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTCOMPROBANTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTCOMPROBANTEPADRE_ID() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTCOMPROBANTEPADRE_ID", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTCUFD() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTCUFD", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTDESCUENTOMONTO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTDESCUENTOMONTO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTDESCUENTOPORCIENTO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTDESCUENTOPORCIENTO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTDOCUMENTOID() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTDOCUMENTOID", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTDUPLICATECHECK() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTDUPLICATECHECK", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTENVIANDO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTENVIANDO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTERRORLOG() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTERRORLOG", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTERRORMESSAGE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTERRORMESSAGE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTERROR_MESSAGEX() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTERROR_MESSAGEX", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTFECHA() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTFECHA", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTFECHAANIO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTFECHAANIO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTFECHAANULACION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTFECHAANULACION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTFECHADIA() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTFECHADIA", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTFECHAMES() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTFECHAMES", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTFECHAPREAPROBACIONCOLE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTFECHAPREAPROBACIONCOLE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTFECHAPROCESO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTFECHAPROCESO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTHEADER_SYSKEYID() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTHEADER_SYSKEYID", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTIDDETRACCION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTIDDETRACCION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTIGV17() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTIGV17", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTIGV18() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTIGV18", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTIGV_RETENIDO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTIGV_RETENIDO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTIMPUESTOTOTAL() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTIMPUESTOTOTAL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTISLOTESIN() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTISLOTESIN", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTMAXSERIE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTMAXSERIE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTMESSAGEERP() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTMESSAGEERP", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTMODE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTMODE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTMONTO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTMONTO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTMOTIVOANULACION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTMOTIVOANULACION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNOTAS() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNOTAS", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMAPROBACION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMAPROBACION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMAPROBACIONIMPRESION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMAPROBACIONIMPRESION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMAPROBASIGNADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMAPROBASIGNADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMCONTROL() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMCONTROL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMERO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMERO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMEROCOMPROBANTE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMEROCOMPROBANTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMORDENCOLEGIO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMORDENCOLEGIO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTNUMSERIEEQUIPO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTNUMSERIEEQUIPO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTORIGINAL() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTORIGINAL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPCOLEGIO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPCOLEGIO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPEDIMENTO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPEDIMENTO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPEMAILTRASLADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPEMAILTRASLADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPFECHATRASLADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPFECHATRASLADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPMOTIVOTRASLADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPMOTIVOTRASLADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPROVEEDORCODIGO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPROVEEDORCODIGO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPROVEEDORDESCRIPCION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPROVEEDORDESCRIPCION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTPUNTOEMISION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTPUNTOEMISION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTQUERVISUALIZACION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTQUERVISUALIZACION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTQuerModificar() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTQuerModificar", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTREFERENCIANO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTREFERENCIANO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTREFSAT() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTREFSAT", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTRETENCION() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTRETENCION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTRETRYCOUNT() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTRETRYCOUNT", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTRUCDESCAZADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTRUCDESCAZADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTSECUENCIAL() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTSECUENCIAL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTSELLOCERTIFICADO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTSELLOCERTIFICADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTSOLICITUDENVIO() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTSOLICITUDENVIO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTSTATUS() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTSTATUS", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTSTATUS_ERP() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTSTATUS_ERP", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTTIPOCOMPROBANTE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTTIPOCOMPROBANTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTTOTALNETOXML() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTTOTALNETOXML", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTTRANSACCIONSAP() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTTRANSACCIONSAP", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_CTWORKFLOWSTATE() As String
+            Get
+                Return ResourceManager.GetString("CONST_CTWORKFLOWSTATE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_MOTIVOANULACION() As String
+            Get
+                Return ResourceManager.GetString("CONST_MOTIVOANULACION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_MentaComa() As String
+            Get
+                Return ResourceManager.GetString("CONST_MentaComa", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_QUERVISUALIZACION() As String
+            Get
+                Return ResourceManager.GetString("CONST_QUERVISUALIZACION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONST_SQLVERSION() As String
+            Get
+                Return ResourceManager.GetString("CONST_SQLVERSION", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property FA_CFDi___ReportesCrystal__Comprobante_de_Pago() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("FA_CFDi___ReportesCrystal__Comprobante_de_Pago", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property File_ProcessCorrectly() As String
+            Get
+                Return ResourceManager.GetString("File_ProcessCorrectly", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property GET_PRESUPUESTOS_FACTURACION_BY_PEDIDO() As String
+            Get
+                Return ResourceManager.GetString("GET_PRESUPUESTOS_FACTURACION_BY_PEDIDO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property GetCertificadaSAT() As String
+            Get
+                Return ResourceManager.GetString("GetCertificadaSAT", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property Lock_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Lock_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property New_Schemas_1() As String
+            Get
+                Return ResourceManager.GetString("New_Schemas_1", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property Param_mdbancos() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Param_mdbancos", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property Param_mdestados() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Param_mdestados", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property Param_mdorigenrecurso() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Param_mdorigenrecurso", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property Param_mdperiodicidadpago() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("Param_mdperiodicidadpago", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property PolizaFacturaIcon() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("PolizaFacturaIcon", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property PolizaFacturaProveedoresIcon() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("PolizaFacturaProveedoresIcon", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property PolizaNotaCreditoIcon() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("PolizaNotaCreditoIcon", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_CheckXmlTemplate() As String
+            Get
+                Return ResourceManager.GetString("QRY_CheckXmlTemplate", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_CreateProcedureXmlTemplate_Copy() As String
+            Get
+                Return ResourceManager.GetString("QRY_CreateProcedureXmlTemplate_Copy", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_CreateProcedureXmlTemplate_basic() As String
+            Get
+                Return ResourceManager.GetString("QRY_CreateProcedureXmlTemplate_basic", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_CreateProcedureXmlTemplate_revert() As String
+            Get
+                Return ResourceManager.GetString("QRY_CreateProcedureXmlTemplate_revert", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_DropProcedureXmlTemplate() As String
+            Get
+                Return ResourceManager.GetString("QRY_DropProcedureXmlTemplate", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_DropProcedureXmlTemplate_Copy() As String
+            Get
+                Return ResourceManager.GetString("QRY_DropProcedureXmlTemplate_Copy", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_DropProcedureXmlTemplate_revert() As String
+            Get
+                Return ResourceManager.GetString("QRY_DropProcedureXmlTemplate_revert", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_GetSqlVersion_basic() As String
+            Get
+                Return ResourceManager.GetString("QRY_GetSqlVersion_basic", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_UpdateNotasSYSTEMNULL() As String
+            Get
+                Return ResourceManager.GetString("QRY_UpdateNotasSYSTEMNULL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_UpdateNotasTXTNULL() As String
+            Get
+                Return ResourceManager.GetString("QRY_UpdateNotasTXTNULL", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_UpdateXMLCTCOLUMNACONCAT() As String
+            Get
+                Return ResourceManager.GetString("QRY_UpdateXMLCTCOLUMNACONCAT", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property QRY_UpdateXmlTemplate() As String
+            Get
+                Return ResourceManager.GetString("QRY_UpdateXmlTemplate", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property REP_FacturaPAC() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("REP_FacturaPAC", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property ReceivedView() As String
+            Get
+                Return ResourceManager.GetString("ReceivedView", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property SCRIPT_VERSION_3_2_3_UPDATE_1() As String
+            Get
+                Return ResourceManager.GetString("SCRIPT_VERSION_3_2_3_UPDATE_1", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property SCRIPT_VERSION_3_2_3_UPDATE_2() As String
+            Get
+                Return ResourceManager.GetString("SCRIPT_VERSION_3_2_3_UPDATE_2", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property SCRIPT_VERSION_UPD_EF_3_3_X_Forma_Pago() As String
+            Get
+                Return ResourceManager.GetString("SCRIPT_VERSION_UPD_EF_3_3_X_Forma_Pago", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_TIPO_COMPROBANTE() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_TIPO_COMPROBANTE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_TIPO_COMPROBANTE_COMPLETE() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_TIPO_COMPROBANTE_COMPLETE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property XMLMunicipios() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("XMLMunicipios", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property XMLUnidadAduana() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("XMLUnidadAduana", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property XMLaduanas() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("XMLaduanas", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property _35() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("_35", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property cfdi_stamp_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("cfdi_stamp_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property claveunidad() As Byte()
+            Get
+                Dim obj As Object = ResourceManager.GetObject("claveunidad", resourceCulture)
+                Return CType(obj,Byte())
+            End Get
+        End Property
+        
+        Friend ReadOnly Property configuration_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("configuration_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property data_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("data_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property eBook_Fincance() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("eBook_Fincance", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property eFacturaGeneral() As String
+            Get
+                Return ResourceManager.GetString("eFacturaGeneral", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property eFacturasGenerico() As String
+            Get
+                Return ResourceManager.GetString("eFacturasGenerico", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property eFcaturas2022() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("eFcaturas2022", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property exportacionXML() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("exportacionXML", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property fileapprove() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("fileapprove", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property files_attached_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("files_attached_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property files_download_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("files_download_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property fileunapprove() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("fileunapprove", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property maestra_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("maestra_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property manage_file_folder_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("manage_file_folder_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property pfx_download_24x24() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("pfx_download_24x24", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property sap_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("sap_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property supplier_products_16x16() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("supplier_products_16x16", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property xml_load() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("xml_load", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property SP_RPT_PAGOSEMITIDOSEXCEL_ZALREVIK() As String
+            Get
+                Return ResourceManager.GetString("SP_RPT_PAGOSEMITIDOSEXCEL_ZALREVIK", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property SP_RPT_PAGOSRECIBIDOSEXCEL_ZALREVIK() As String
+            Get
+                Return ResourceManager.GetString("SP_RPT_PAGOSRECIBIDOSEXCEL_ZALREVIK", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_APROBATION_NUMBER() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_APROBATION_NUMBER", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_APROBATION_YEAR() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_APROBATION_YEAR", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_DOC_DATE() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_DOC_DATE", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_FIRST_FOLIO() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_FIRST_FOLIO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_GENERA_ISH() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_GENERA_ISH", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_NEXT_FOLIO() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_NEXT_FOLIO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_SERIAL_KEY() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_SERIAL_KEY", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property TABLE_SERIE_SERIE_RETENCION() As String
+            Get
+                Return ResourceManager.GetString("TABLE_SERIE_SERIE_RETENCION", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace

@@ -1478,7 +1478,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     MessageBox.Show("Exportando pagos Recibidos")
                     Dim dt As DataTable
                     dt = Nothing
-                    Dim q As String = My.Resources.SP_RPT_PAGOSRECIBIDOSEXCEL_ZALREVIK.ToString
+                    Dim q As String = Facturak.My.Resources.SP_RPT_PAGOSRECIBIDOSEXCEL_ZALREVIK.ToString
                     Dim cls As New CLS_MAESTRA With {
                         .ConnectionString = ConnectionString
                     }
@@ -1492,7 +1492,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                 MessageBox.Show("Exportando pagos Emitidos")
                 Dim dt2 As DataTable
                 dt2 = Nothing
-                Dim q2 As String = My.Resources.SP_RPT_PAGOSEMITIDOSEXCEL_ZALREVIK.ToString
+                Dim q2 As String = Facturak.My.Resources.SP_RPT_PAGOSEMITIDOSEXCEL_ZALREVIK.ToString
                 q2 = q2.Replace("@AN_ACT", Anio)
                 q2 = q2.Replace("@MES", Mes)
                 dt2 = SqlHelper.ExecuteDatatable(q2, ConnectionString)
