@@ -18,9 +18,6 @@ Partial Public Class CLS_OperacionBAL
     ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
     Private Const BookId As String = "BookId"
     Private Const BuscarSucursal As String = "BuscarSucursal"
-    Private Const ComprobanteTipoDeComprobante As String = "ComprobanteTipoDeComprobante"
-    Private Const LicenseValidator As String = "LicenseValidator"
-    Private Const Signer As String = "Signer"
     Private Const m_SeriesBookId As String = "m_SeriesBookId"
 
     ''' <summary>

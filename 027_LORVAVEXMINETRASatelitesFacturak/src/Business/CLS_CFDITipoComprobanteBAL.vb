@@ -15,7 +15,6 @@ Namespace Business
 
 	Public Class CLS_CFDITipoComprobanteBAL
 	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-	    Private Const CFDITipoDocumento_2022 As String = "CFDITipoDocumento_2022"
 	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
 	    Private Const GetCatalogoTipoComprobanteXlsx As String = "GetCatalogoTipoComprobanteXlsx"
 
@@ -173,5 +172,7 @@ Namespace Business
 		End Function
 
 
+	    ''' <summary>The kinds of document of the SAT catalogue rows.</summary>
+	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = Comprobante : End Class
 	End Class
 End Namespace

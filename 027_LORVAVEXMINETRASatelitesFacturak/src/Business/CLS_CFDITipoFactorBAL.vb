@@ -17,7 +17,6 @@ Namespace Business
 
 	Public Class CLS_CFDITipoFactorBAL
 	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-	    Private Const CFDITipoAyuda_2022 As String = "CFDITipoAyuda_2022"
 	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
 	    Private Const GetCatalogoTipoFactorXlsx As String = "GetCatalogoTipoFactorXlsx"
 		Public Const m_Version As String = "4.4.5.9"
@@ -221,5 +220,7 @@ Namespace Business
 		End Function
 
 
+	    ''' <summary>The kinds of help of the SAT catalogue rows.</summary>
+	    Private NotInheritable Class CFDITipoAyuda_2022 : Public Const TipoFactor As String = TipoFactor : End Class
 	End Class
 End Namespace

@@ -16,7 +16,6 @@ Namespace Business
 
 	Public Class CLS_CFDITipoRelacionBAL
 	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-	    Private Const CFDITipoDocumento_2022 As String = "CFDITipoDocumento_2022"
 	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
 	    Private Const GetCatalogoTipoRelacionXlsx As String = "GetCatalogoTipoRelacionXlsx"
 		Public Const m_Version As String = "4.4.5.9"
@@ -168,5 +167,7 @@ Namespace Business
 		End Function
 
 
+	    ''' <summary>The kinds of document of the SAT catalogue rows.</summary>
+	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = Comprobante : End Class
 	End Class
 End Namespace

@@ -10,7 +10,6 @@ Namespace DataLayer
 	Public Class CLS_AddendaDAO
 		Inherits CLS_BaseDataObject
 	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-	    Private Const BookDomainsIn As String = "BookDomainsIn"
 
 #Region " Propiedades "
 

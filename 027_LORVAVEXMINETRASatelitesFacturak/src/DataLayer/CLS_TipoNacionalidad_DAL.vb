@@ -9,8 +9,6 @@ Namespace DataLayer
 	''' </summary>
 	Public Class CLS_TipoNacionalidad_DAL
 	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-	    Private Const BackOfficeFields As String = "BackOfficeFields"
-	    Private Const VERY_STRICT_QUERIES As String = "VERY_STRICT_QUERIES"
 		''' <summary>
 		''' Nombre de la tabla de tipos de nacionalidades
 		''' </summary>
@@ -134,5 +132,8 @@ Namespace DataLayer
 				Throw ex
 			End Try
 		End Sub
+	    ''' <summary>The nationality book's field and the query of its rows.</summary>
+	    Private NotInheritable Class BackOfficeFields : Public Const NacionalidadFld As String = Nacionalidad : End Class
+	    Private NotInheritable Class VERY_STRICT_QUERIES : Public Const GetItemsFromTable As String = SELECT * FROM {0} : End Class
 	End Class
 End Namespace
