@@ -173,6 +173,6 @@ Namespace Business
 
 
 	    ''' <summary>The kinds of document of the SAT catalogue rows.</summary>
-	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = Comprobante : End Class
+	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = "Comprobante" : End Class
 	End Class
 End Namespace

@@ -221,6 +221,6 @@ Namespace Business
 
 
 	    ''' <summary>The kinds of help of the SAT catalogue rows.</summary>
-	    Private NotInheritable Class CFDITipoAyuda_2022 : Public Const TipoFactor As String = TipoFactor : End Class
+	    Private NotInheritable Class CFDITipoAyuda_2022 : Public Const TipoFactor As String = "TipoFactor" : End Class
 	End Class
 End Namespace

@@ -133,7 +133,7 @@ Namespace DataLayer
 			End Try
 		End Sub
 	    ''' <summary>The nationality book's field and the query of its rows.</summary>
-	    Private NotInheritable Class BackOfficeFields : Public Const NacionalidadFld As String = Nacionalidad : End Class
-	    Private NotInheritable Class VERY_STRICT_QUERIES : Public Const GetItemsFromTable As String = SELECT * FROM {0} : End Class
+	    Private NotInheritable Class BackOfficeFields : Public Const NacionalidadFld As String = "Nacionalidad" : End Class
+	    Private NotInheritable Class VERY_STRICT_QUERIES : Public Const GetItemsFromTable As String = "SELECT * FROM {0}" : End Class
 	End Class
 End Namespace
