@@ -131,6 +131,13 @@ Namespace Global
         End Function
     End Class
 
+    ''' <summary>Hidden texts looked up by number through StringTable.GetString.</summary>
+    Friend NotInheritable Class StringTable
+        Friend Shared Function GetString(ByVal n As Integer) As String
+            Return n.ToString()
+        End Function
+    End Class
+
     ''' <summary>Two more look-ups of hidden texts by number (Na, ebc).</summary>
     Friend Module HiddenTextLookups
         Friend Function Na(ByVal n As Integer) As String

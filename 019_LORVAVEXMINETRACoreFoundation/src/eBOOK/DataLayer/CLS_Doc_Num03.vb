@@ -53,9 +53,19 @@ Namespace eBOOK.DataLayer
             Return FirstOrNothing(Of CLS_Doc_Num03)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Id_Num] = @p0", TableName), FieldId))
         End Function
 
+        ''' <summary>Insert on the object's own connection.</summary>
+        Public Function Insert() As Integer
+            Return Insert(ConnectionString)
+        End Function
+
         Public Function Insert(ByVal ConnString As String) As Integer
             Id_Num = InsertEntity(ConnString, TableName, Me, "Id_Num")
             Return Id_Num
+        End Function
+
+        ''' <summary>Update on the object's own connection.</summary>
+        Public Function Update() As Integer
+            Return Update(ConnectionString)
         End Function
 
         Public Function Update(ByVal ConnString As String) As Integer

@@ -47,9 +47,19 @@ Namespace eBOOK.DataLayer
             If Table.Rows.Count > 0 Then Fill(Me, Table.Rows(0))
         End Sub
 
+        ''' <summary>Insert on the object's own connection.</summary>
+        Public Function Insert() As Integer
+            Return Insert(ConnectionString)
+        End Function
+
         Public Function Insert(ByVal ConnString As String) As Integer
             Cve_Doc = InsertEntity(ConnString, TableName, Me, "Cve_Doc")
             Return Cve_Doc
+        End Function
+
+        ''' <summary>Update on the object's own connection.</summary>
+        Public Function Update() As Integer
+            Return Update(ConnectionString)
         End Function
 
         Public Function Update(ByVal ConnString As String) As Integer
