@@ -365,7 +365,7 @@ Partial Public Class CLS_ComprobanteDAO
                 End If
             Next
 
-            Dim bookinfo As CLS_BookInfo = New CLS_Book().GetBook("CFDI")
+            Dim bookinfo As CLS_BookInfo = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("CFDI")
             Dim BID As String = String.Empty
 
             If bookinfo IsNot Nothing Then

@@ -73,12 +73,12 @@ Partial Public Class CLS_OperacionBAL
                 End With
                 .Conceptos.Add(__ConceptoEntity)
 
-                .Emisor = New EmisorEntity()
+                .Emisor = New CFDLib.Entities.EmisorEntity()
                 .Emisor.RFC = EmisorInfo.Rfc
                 .Emisor.RegimenFiscal = (gGeneralConfig.RegimenFiscal).Trim
                 .Emisor.Nombre = EmisorInfo.RazonSocial
 
-                .Receptor = New ReceptorEntity()
+                .Receptor = New CFDLib.Entities.ReceptorEntity()
                 .Receptor.RFC = OperacionInfo.Receptor.Rfc
                 .Receptor.Nombre = OperacionInfo.Receptor.RazonSocial
                 .Receptor.Email = OperacionInfo.Receptor.Email

@@ -103,7 +103,7 @@ Public Class CLS_PrintTemplateBAL
 
             Dim ReportFileName As String = String.Empty
             Dim LocalFileFullPath As String
-            Dim daFileAttach As New CLS_FileAttach With {.ConnectionString = ConnectionString}
+            Dim daFileAttach As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach With {.ConnectionString = ConnectionString}
             ' The attachment is looked up by the template's Id, so Id must already hold the
             ' stored record's key, for example after GetPrintTemplate.
             Dim Metadata As CLS_FileAttachInfo = daFileAttach.GetFileAttach(AppModuleID.id_PrintTemplate, PrintTemplateInfo.Id, False)
@@ -165,7 +165,7 @@ Public Class CLS_PrintTemplateBAL
             Dim flds As CLS_Template_Field_Collection
             Dim binfo As CLS_BookInfo
             Dim bname As String
-            Dim _Template As CLS_Template
+            Dim _Template As CoreFoundation.eBook.BusinessLayer.CLS_Template
             Dim bstructure As CLS_BookStructure
 
             ' Same text as PrintTemplateModuleName.
@@ -247,7 +247,7 @@ Public Class CLS_PrintTemplateBAL
             fld.Hide = True
             flds.Add(fld)
 
-            _Template = New CLS_Template
+            _Template = New CoreFoundation.eBook.BusinessLayer.CLS_Template
             _Template.Description = binfo.Name
             _Template.Fields = flds
             _Template.Version = TemplateVersion

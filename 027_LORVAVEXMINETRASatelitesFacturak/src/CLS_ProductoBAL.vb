@@ -118,11 +118,11 @@ Public Class CLS_ProductoBAL
 	Public Sub cxcCampo_CveCtaContable()
 		'verificar que tenga este campo = SatCustomer id reference, 
 		'Contabilidad electronica. En el programa 'Maestra de Clientes', el campo 'Cuenta Contable' debe tener un tab de 'Ayuda'.
-		Dim oBook As CLS_BookInfo = New CLS_Book().GetBook("CLIENTES")
+		Dim oBook As CLS_BookInfo = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("CLIENTES")
 		Dim oTmp As CLS_Template_Fields
 		Dim oColTmp As CLS_Template_Field_Collection
 		Dim Col_TabEst As List(Of CLS_TabEstInfo)
-		Dim oHelp As New CLS_HELP
+		Dim oHelp As New CoreFoundation.eBook.BusinessLayer.CLS_HELP
 		Dim oTabEst As New CLS_TabEstInfo
 		Dim tmp_id As Integer = 0
 
@@ -192,7 +192,7 @@ Public Class CLS_ProductoBAL
 				' This sets the global gSinfConnectionString as a side effect, so later data
 				' access in the process uses this project's database.
 				gSinfConnectionString = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(selProjecting.EbookServer, selProjecting.EbookUser, selProjecting.EbookPassword, selProjecting.EbookDatabase)
-				Dim doc As New CLS_Book_Document(New CLS_Book().GetBook("C07"))
+				Dim doc As New CLS_Book_Document(New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("C07"))
 				doc.SetNumDocto(1)
 				If doc.dtEnc Is Nothing OrElse doc.dtEnc.Rows.Count <= 0 Then Throw New Exception("No fue posible determinar el documento para crear la cuenta contable")
 				Dim SbricaParentAccount As String = String.Empty, SbricaAccountByProduct As String, CustomerById_FieldName As String = String.Empty, AccountNoEditable As String = String.Empty, AccountNoVisible As String = String.Empty, AccountNoDescription As String = String.Empty
@@ -274,7 +274,7 @@ Public Class CLS_ProductoDAO
 			' This returns 0 when the CLIENTES book is not configured.
 			If BookId <= 0 Then Return 0
 
-			TabEstHelp.Description = "Helper " & CLS_Book.DefaultProductsName
+			TabEstHelp.Description = "Helper " & CoreFoundation.eBook.BusinessLayer.CLS_Book.DefaultProductsName
 
 			' The description works as the lookup key, so an existing helper is reused instead
 			' of being inserted again.
@@ -294,7 +294,7 @@ Public Class CLS_ProductoDAO
 
 			' The code is the default template code followed by the book id. For a book id of
 			' 12 it ends in "12".
-			TabEstHelp.Code = CLS_Book.DefaultProductTemplateCode & CStr(BookId)
+			TabEstHelp.Code = CoreFoundation.eBook.BusinessLayer.CLS_Book.DefaultProductTemplateCode & CStr(BookId)
 
 			TabEstHelp.Header1 = "Code"
 			TabEstHelp.Header2 = "Description"

@@ -116,7 +116,7 @@ Public Class CLS_TipoComprobanteBAL
             Dim bookname = (String.Format("Libro CFDs: {0}", CLS_TipoComprobanteDAO.BookName))
             ' chk starts as True and is And-ed with a single check, so the result equals that
             ' check.
-            chk = chk And (New CLS_Book With {.ConnectionString = Me.ConnectionString}).ChkifBookExists(bookname)
+            chk = chk And (New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = Me.ConnectionString}).ChkifBookExists(bookname)
 
             Return chk
         Catch ex As Exception
@@ -130,7 +130,7 @@ Public Class CLS_TipoComprobanteBAL
             Dim bookname = (String.Format("Libro CFDs: {0}", CLS_TipoComprobanteDAO.BookName))
             ' This existence check uses a CLS_Book with no connection string set. The book is then
             ' created against the system connection string, not this instance's.
-            If Not New CLS_Book().ChkifBookExists(bookname) Then
+            If Not New CoreFoundation.eBook.BusinessLayer.CLS_Book().ChkifBookExists(bookname) Then
                 BookId = MOD_Funciones.CreateBook(bookname, "Libro para la generacion de CFDs. Se necesita Timbratuabs y Listas de Precio.", True, False, 370, [GLOBAL].CONFIG.SystemConnectionString)
                 ' Fields are checked only when creation returned a positive id. If the book
                 ' already exists, or creation fails, the result is 0 and no fields are checked.
@@ -168,7 +168,7 @@ Public Class CLS_TipoComprobanteBAL
         ' is found.
         Dim HelpId = oTipoOperacionBAL.GetOrCreateTipoOperacionHelp()
         'Verificar los fields de Tipo de comprobante
-        Dim TemplCFD = (New CLS_Book).GetBook(BookName)
+        Dim TemplCFD = (New CoreFoundation.eBook.BusinessLayer.CLS_Book).GetBook(BookName)
         Dim _fields = CLS_Template_Fields.FindBy(New CLS_Template_Fields With {.FieldName = "TipoOperacion", .SectionType = "E"c, .TemplateId = TemplCFD.TemplateId})
         If _fields IsNot Nothing Then
             If _fields.Count > 0 Then
@@ -184,7 +184,7 @@ Public Class CLS_TipoComprobanteBAL
 
     Public Sub ImportTypeCFD()
         'Obtener los templates
-        Dim TemplCFD = (New CLS_Book).GetBook(BookName)
+        Dim TemplCFD = (New CoreFoundation.eBook.BusinessLayer.CLS_Book).GetBook(BookName)
         Dim businessLayer = New CLS_TipoOperacionBAL
         Try
             'TipoOperacion
@@ -431,7 +431,7 @@ Public Class CLS_TipoComprobanteBAL
             _Fld.ActualizaChecka = True
             _fields.Add(_Fld)
 
-            Dim TemplCFD As New CLS_Template
+            Dim TemplCFD As New CoreFoundation.eBook.BusinessLayer.CLS_Template
             TemplCFD.Description = book.Name
             TemplCFD.Fields = _fields
             ' The template version here is 1.0.5, not the class's TemplateVersion constant.
@@ -461,13 +461,13 @@ Public Class CLS_TipoComprobanteBAL
 
     Public Function GetOrCreateTipoComprobanteHelp() As Integer
         Dim itemId As Integer = 0
-        Dim BookId As Integer = (New CLS_Book).GetId(BookName)
+        Dim BookId As Integer = (New CoreFoundation.eBook.BusinessLayer.CLS_Book).GetId(BookName)
         ' The header table name is looked up before BookId is checked, so this call runs even when
         ' the book does not exist.
         Dim TableName = (New CLS_MAESTRA).GetHeaderTableName(BookName)
         ' Returns 0 when the book is not found. No help is searched or created then.
         If BookId > 0 Then
-            Dim oHelp As New CLS_HELP
+            Dim oHelp As New CoreFoundation.eBook.BusinessLayer.CLS_HELP
             Dim searchObject As New CLS_TabEstInfo
             searchObject.Description = TipoComprobanteHelpName
             Dim _result = oHelp.FindBy(searchObject)

@@ -480,7 +480,7 @@ Public Module MOD_Funciones
 
         Try
 
-            Dim BookEbook As New CLS_Book With {.ConnectionString = ConnectionString}
+            Dim BookEbook As New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = ConnectionString}
 
             If Not BookEbook.ChkifBookExists(BookName) Then
                 'Crear Template
@@ -527,11 +527,11 @@ Public Module MOD_Funciones
     ''' <remarks></remarks>
     Public Function CreateBook(ByVal BookName As String, ByVal Description As String, ByVal IsForModule As Boolean, ByVal Template As CoreFoundation.eBook.BusinessLayer.CLS_Template, ByVal Interno As Boolean, ByVal ConnectionString As String) As Integer
 
-        Dim objBook As CLS_Book
+        Dim objBook As CoreFoundation.eBook.BusinessLayer.CLS_Book
         Dim newbookInfo As CoreFoundation.eBook.EntityObjects.CLS_BookInfo
 
         Try
-            objBook = New CLS_Book With {.ConnectionString = ConnectionString}
+            objBook = New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = ConnectionString}
 
             If Not objBook.ChkifBookExists(BookName) Then
                 ' The template must already be saved, i.e. have an Id above 0.
@@ -581,7 +581,7 @@ Public Module MOD_Funciones
     Public Function CreateBookOnlyWithFixedFields(ByVal BookName As String, ByVal Description As String, ByVal IsMonthlyBook As Boolean, ByVal TemplateId As Integer, ByVal ConnectionString As String) As Integer
 
         Try
-            Dim objBook As New CLS_Book With {.ConnectionString = ConnectionString}
+            Dim objBook As New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = ConnectionString}
 
             If Not objBook.ChkifBookExists(BookName) Then
                 If TemplateId > 0 Then

@@ -91,7 +91,7 @@ Public Class cceColonias
                 .Name = m_BookName
             End With
 
-            Dim Template As New CLS_Template
+            Dim Template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
             With Template
                 .Description = m_BookName
                 .Fields = GetTemplateFieldCollection()
@@ -141,13 +141,13 @@ Public Class cceColonias
         Try
 
             'Verify if Book is defined
-            Dim BookInfo = (New CLS_Book).GetBook(m_BookName)
+            Dim BookInfo = (New CoreFoundation.eBook.BusinessLayer.CLS_Book).GetBook(m_BookName)
             Dim TabEstInfo As CLS_TabEstInfo
             Dim BookId As Integer
             If BookInfo IsNot Nothing Then
                 If BookInfo.Id > 0 Then
 
-                    Dim tab As New CLS_HELP
+                    Dim tab As New CoreFoundation.eBook.BusinessLayer.CLS_HELP
 
                     'Create show tabs (according to the selection)
                     'Add help code

@@ -110,7 +110,7 @@ Public Class cceCodigosPostales
                 .Name = m_BookName
             End With
 
-            Dim Template As New CLS_Template
+            Dim Template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
             With Template
                 .Description = m_BookName
                 .Fields = GetTemplateFieldCollection()
@@ -162,13 +162,13 @@ Public Class cceCodigosPostales
         Try
 
             'Verify if Book is defined
-            Dim BookInfo = (New CLS_Book).GetBook(m_BookName)
+            Dim BookInfo = (New CoreFoundation.eBook.BusinessLayer.CLS_Book).GetBook(m_BookName)
             Dim TabEstInfo As CLS_TabEstInfo
             Dim BookId As Integer
             If BookInfo IsNot Nothing Then
                 If BookInfo.Id > 0 Then
 
-                    Dim tab As New CLS_HELP
+                    Dim tab As New CoreFoundation.eBook.BusinessLayer.CLS_HELP
 
                     'Create show tabs (according to the selection)
                     'Add help code
@@ -216,7 +216,7 @@ ADDTAB:
     ''' ends without a Return and yields False.
     ''' </summary>
     Public Function BookIsCreated() As Boolean
-        Dim BookInfo = (New CLS_Book).GetBook(m_BookName)
+        Dim BookInfo = (New CoreFoundation.eBook.BusinessLayer.CLS_Book).GetBook(m_BookName)
         If BookInfo IsNot Nothing Then
             If BookInfo.Id > 0 Then
                 Return True

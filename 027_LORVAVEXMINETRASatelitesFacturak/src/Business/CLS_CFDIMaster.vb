@@ -18,7 +18,7 @@ Public Class CLS_CFDIMaster
 
 
     Public Sub DescargarCatalogosCfdi33(form As Form)
-        Dim book As New CLS_Book
+        Dim book As New CoreFoundation.eBook.BusinessLayer.CLS_Book
         Try
             ' The book structures and lookups are prepared before any catalog is saved, because
             ' SaveCatalogo looks up each book's header table and id. Each of these three calls
@@ -142,7 +142,7 @@ Public Class CLS_CFDIMaster
         Try
             Dim TableName As String = String.Empty
 
-            Dim Header_Table As String = Functions.GetHeaderTableName(p.a(917074413))
+            Dim Header_Table As String = CoreFoundation.eBook.BusinessLayer.Functions.GetHeaderTableName(p.a(917074413))
 
             If Header_Table <> String.Empty Then
                 TableName = Header_Table
@@ -150,7 +150,7 @@ Public Class CLS_CFDIMaster
 
             If TableName <> String.Empty Then
 
-                Dim book As CLS_BookInfo = New CLS_Book().GetBook(p.a(917074413))
+                Dim book As CLS_BookInfo = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook(p.a(917074413))
 
                 Dim fmFields As CLS_Template_Field_Collection = CLS_Template_Fields.FindBy(New CLS_Template_Fields() With {.FieldName = p.a(917074339), .SectionType = "E"c, .TemplateId = book.TemplateId})
                 If fmFields IsNot Nothing Then
@@ -179,7 +179,7 @@ Public Class CLS_CFDIMaster
         Try
             Dim TableName As String = String.Empty
 
-            Dim Header_Table As String = Functions.GetHeaderTableName(p.a(917073921))
+            Dim Header_Table As String = CoreFoundation.eBook.BusinessLayer.Functions.GetHeaderTableName(p.a(917073921))
 
             If Header_Table <> String.Empty Then
                 TableName = Header_Table
@@ -187,7 +187,7 @@ Public Class CLS_CFDIMaster
 
             If TableName <> String.Empty Then
 
-                Dim book As CLS_BookInfo = New CLS_Book().GetBook(p.a(917073921))
+                Dim book As CLS_BookInfo = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook(p.a(917073921))
 
                 ' This is the same field name and the same position as in the clients book.
                 Dim fmFieldIVA As CLS_Template_Field_Collection = CLS_Template_Fields.FindBy(New CLS_Template_Fields() With {.FieldName = p.a(917074339), .SectionType = "E"c, .TemplateId = book.TemplateId})
@@ -248,7 +248,7 @@ Public Class CLS_CFDIMaster
 
 
     Public Sub ActualizarBooksCFDI33(form As Form)
-        Dim book As New CLS_Book
+        Dim book As New CoreFoundation.eBook.BusinessLayer.CLS_Book
 
         Try
             Dim bookname As String = p.a(917073265)
@@ -467,7 +467,7 @@ Public Class CLS_CFDIMaster
 
             Dim HeaderTableName = New CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}.GetHeaderTableName(BookName)
             Dim sqlInsert = String.Format(p.a(917067322), HeaderTableName)
-            Dim idLibro = New CLS_Book().GetBook(BookName).Id
+            Dim idLibro = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook(BookName).Id
             ' The book id is stored as text in every loaded row.
             Dim folContable As String = idLibro
             Dim fecha As DateTime = DateTime.Now
@@ -576,7 +576,7 @@ Public Class CLS_CFDIMaster
         Dim TableName As String
         TableName = HeaderTableName
 
-        Dim IdLibro = New CLS_Book().GetBook(BookName).Id
+        Dim IdLibro = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook(BookName).Id
 
         Dim Connection As New System.Data.SqlClient.SqlConnection
         Connection.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
@@ -598,7 +598,7 @@ Public Class CLS_CFDIMaster
     ''' values.
     ''' </summary>
     Public Sub BindingPorcentajeIVAPrefactura()
-        Dim _Book As New CLS_Book
+        Dim _Book As New CoreFoundation.eBook.BusinessLayer.CLS_Book
         Dim serie_Bal As New CLS_SerieBAL
 
         For Each serieInf In serie_Bal.GetSeries()
@@ -638,7 +638,7 @@ Public Class CLS_CFDIMaster
     Private Sub AddFieldFormatCfdi(ByVal secType As String, ByVal fieldName As String,
                                       ByVal hideField As Boolean, ByVal isMandatoryField As Boolean, ByVal defVal As String, ByVal description As String,
                                       ByVal formula As String, Optional xcord As Integer = 0, Optional ycord As Integer = 0)
-        Dim _Book As New CLS_Book
+        Dim _Book As New CoreFoundation.eBook.BusinessLayer.CLS_Book
         Dim serie_Bal As New CLS_SerieBAL
 
         For Each serieInf In serie_Bal.GetSeries()
@@ -683,7 +683,7 @@ Public Class CLS_CFDIMaster
     Private Sub AddFieldFormatCfdiEgreso(ByVal secType As String, ByVal fieldName As String,
                                      ByVal hideField As Boolean, ByVal isMandatoryField As Boolean, ByVal defVal As String, ByVal description As String,
                                      ByVal formula As String, Optional xcord As Integer = 0, Optional ycord As Integer = 0)
-        Dim _Book As New CLS_Book
+        Dim _Book As New CoreFoundation.eBook.BusinessLayer.CLS_Book
         Dim serie_Bal As New CLS_SerieBAL
 
         For Each Serie As CLS_SerieInfo In serie_Bal.GetSeries()

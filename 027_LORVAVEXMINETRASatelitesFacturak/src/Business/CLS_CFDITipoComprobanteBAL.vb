@@ -101,7 +101,7 @@ Namespace Business
 				book.Name = "Book_" + m_BookName
 				book.HeaderTableName = "Book_" + m_BookName
 
-				Dim template As New CLS_Template
+				Dim template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
 				template.Description = "Book_" + m_BookName
 				template.Fields = GetTemplateFieldCollection()
 				template.Version = "Template_" + m_BookName

@@ -47,7 +47,7 @@ Namespace Business
 		'Obtener de la plantilla los campos de factor de subtotal y descuento
 		'Actualizar ayuda para que no autocomplete y no ser editable
 		Public Sub GetOrCreateTipoFactorPefacturaAyuda()
-			Dim oLibro As CLS_Book = New CLS_Book
+			Dim oLibro As CoreFoundation.eBook.BusinessLayer.CLS_Book = New CoreFoundation.eBook.BusinessLayer.CLS_Book
 			Dim oSerieBal As CLS_SerieBAL = New CLS_SerieBAL
 			Dim oTemplateField As CLS_Template_Fields
 			Dim oTemplateFieldColl As CLS_Template_Field_Collection
@@ -150,7 +150,7 @@ Namespace Business
 				book.Name = "Book_" + m_BookName
 				book.HeaderTableName = "Book_" + m_BookName
 
-				Dim template As New CLS_Template
+				Dim template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
 				template.Description = "Book_" + m_BookName
 				template.Fields = GetTemplateFieldCollection()
 				template.Version = "Template_" + m_BookName

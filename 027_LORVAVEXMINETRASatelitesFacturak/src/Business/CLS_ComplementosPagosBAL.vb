@@ -392,7 +392,7 @@ Namespace Business
                 Dim FoliosControlBAL As New CLS_FoliosControlBAL
                 Dim NumeroFolio As Integer
                 FolioControlInfo = New CLS_FoliosControlInfo
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
                     FolioControlInfo = FoliosControlBAL.GetFoliosControl(SQLCmdWT)
                     ' The check passes as long as consumed folios do not exceed purchased ones.
                     ' With 100 bought, 100 consumed still passes and 101 throws. It only runs for
@@ -444,7 +444,7 @@ Namespace Business
                     ' provider. If that provider has no configuration row, the call fails before
                     ' anything is signed. In test mode UsuarioPAC and PasswordPAC stay unset.
                     If gGeneralConfig.CFDIEnProduccion Then ' Obtiene las credenciales del PAC, solo para Produccion
-                        If gGeneralConfig.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SF Then
+                        If gGeneralConfig.PSECFDI = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.SF Then
                             Dim ConfiguracionPacBal As New CLS_ConfiguracionPacBAL
                             ConfigurationPacInfo = ConfiguracionPacBal.GetConfiguracionPAC
                             If ConfigurationPacInfo IsNot Nothing Then
@@ -518,7 +518,7 @@ Namespace Business
                     ' Only CFD33 is generated. For any other CFDVersion, ResultadoCFDI stays
                     ' Nothing and the next line throws, which rolls the transaction back.
                     Select Case gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.CFD33
+                        Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33
                             ResultadoCFDI = (New CFDLib.CFD33).GeneraFacturaEx(CfdiCert, FoliosTran, ComprobanteFiscal, keyFileDecoded, xmlPath, ConfiguracionCFDI, gGeneralConfig.CFDIEnProduccion)
 
                     End Select
@@ -531,20 +531,20 @@ Namespace Business
                     ' CFDIEnProduccion And SendCFDIToMinetra, so that flag is True only when both
                     ' settings are. Providers that have no case here, including ePlanning and
                     ' FacturacionModerna, reach Case Else and throw.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
                         With CType(New CFDLib.CFD33, CFDLib.CFD33)
                             Select Case gGeneralConfig.PSECFDI
-                                Case CLS_GeneralConfigInfo.ePSECFDI.Edicom
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Edicom
                                     ResultadoCFDI = .CertifyInvoiceWithEdicom(ComprobanteFiscal, ResultadoCFDI, ConfiguracionCFDI, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, PROCNASA.GLOBAL.CONFIG.LicenseCode, PROCNASA.GLOBAL.CONFIG.ProjectCode)
-                                Case CLS_GeneralConfigInfo.ePSECFDI.Ecodex
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Ecodex
                                     ResultadoCFDI = .CertifyInvoiceWithEcodexEx(ComprobanteFiscal, ResultadoCFDI, ConfiguracionCFDI, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, PROCNASA.GLOBAL.CONFIG.LicenseCode, PROCNASA.GLOBAL.CONFIG.ProjectCode)
-                                Case CLS_GeneralConfigInfo.ePSECFDI.Konesh
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Konesh
                                     ResultadoCFDI = .CertifyInvoiceWithKonesh(ComprobanteFiscal, ResultadoCFDI, ConfiguracionCFDI, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, PROCNASA.GLOBAL.CONFIG.LicenseCode, PROCNASA.GLOBAL.CONFIG.ProjectCode)
-                                Case CLS_GeneralConfigInfo.ePSECFDI.SF
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.SF
                                     ResultadoCFDI = .CertifyInvoiceWithSolucionFactible(ComprobanteFiscal, ResultadoCFDI, ConfiguracionCFDI, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, PROCNASA.GLOBAL.CONFIG.LicenseCode, PROCNASA.GLOBAL.CONFIG.ProjectCode)
-                                Case CLS_GeneralConfigInfo.ePSECFDI.EcomercioDigital
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.EcomercioDigital
                                     ResultadoCFDI = .CertifyInvoiceWithComercioDigitalHTML(ComprobanteFiscal, ResultadoCFDI, ConfiguracionCFDI, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, PROCNASA.GLOBAL.CONFIG.LicenseCode, PROCNASA.GLOBAL.CONFIG.ProjectCode)
-                                Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                                     ResultadoCFDI = .CertifyInvoiceWithInvoiceOne(ComprobanteFiscal, ResultadoCFDI, ConfiguracionCFDI, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, PROCNASA.GLOBAL.CONFIG.LicenseCode, PROCNASA.GLOBAL.CONFIG.ProjectCode)
                                 Case Else
 #Disable Warning BC40000 ' El tipo o miembro están obsoletos.
@@ -602,21 +602,21 @@ Namespace Business
                         ' name. For any other version, PSECFDI keeps the record's default.
                         If gGeneralConfig.CFDVersion = 1 Or gGeneralConfig.CFDVersion = 3 Or gGeneralConfig.CFDVersion = 4 Then 'Versiones con PSE
                             Select Case gGeneralConfig.PSECFDI
-                                Case CLS_GeneralConfigInfo.ePSECFDI.Edicom
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Edicom
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.Edicom
-                                Case CLS_GeneralConfigInfo.ePSECFDI.Ecodex
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Ecodex
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.Ecodex
-                                Case CLS_GeneralConfigInfo.ePSECFDI.Konesh
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Konesh
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.Konesh
-                                Case CLS_GeneralConfigInfo.ePSECFDI.SF
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.SF
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.SF
-                                Case CLS_GeneralConfigInfo.ePSECFDI.EcomercioDigital
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.EcomercioDigital
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.EcomercioDigital
-                                Case CLS_GeneralConfigInfo.ePSECFDI.ePlanning
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.ePlanning
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.ePlanning
-                                Case CLS_GeneralConfigInfo.ePSECFDI.FacturacionModerna
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.FacturacionModerna
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.FacturacionModerna
-                                Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
+                                Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                                     CfdRecord.PSECFDI = CLS_ComprobanteInfo.ePSECFDI.InvoiceOne
                             End Select
                         End If
@@ -688,7 +688,7 @@ Namespace Business
                 End If
                 Dim ComprobanteFiscalTemp As New CFDLib.Entities.Cfd33.Comprobante
                 With ComprobanteFiscalTemp
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then 'Ya no es necesario pues siempre es 3.3
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then 'Ya no es necesario pues siempre es 3.3
                         .Version = CFDLib.Entities.Cfd33.Comprobante.VersionCfdi33
                     End If
                     Hoy = Now()

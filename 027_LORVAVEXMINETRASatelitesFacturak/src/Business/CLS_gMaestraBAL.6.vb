@@ -104,7 +104,7 @@ Partial Public Class CLS_gMaestraBAL
                 objCube.AllowExportExcel = True
                 objCube.AllowPrintPreview = True
 
-                Dim BalAttach As New CLS_FileAttach
+                Dim BalAttach As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
                 ' The attachment is saved with FileData set to Nothing, so it carries a file name
                 ' but no content.
                 Dim objAttach As New CLS_FileAttachInfo With {.ProgramSec = My.PPL.ID917100242, .IdSec = IdCube, .AttachDate = DateTime.Now, .FileName = My.PPL.ID917100217, .FileData = Nothing}
@@ -186,7 +186,7 @@ Partial Public Class CLS_gMaestraBAL
     ''' is inserted only when none exists. Returns 0 when the header table name is null or empty.
     ''' </summary>
     Private Function GetTabEstdComprobante() As Integer
-        Dim BalBook As New CLS_Book
+        Dim BalBook As New CoreFoundation.eBook.BusinessLayer.CLS_Book
         Dim bookId As Integer = BalBook.GetBookId(My.PPL.ID917100072)
         Dim DaoMaestra As New CLS_MAESTRA
         Dim TabEst As CLS_TabEstInfo

@@ -113,7 +113,7 @@ Public Class CLS_AddendaBAL
             Dim PdfInBase64 As String = String.Empty
 
             Dim DocRef As String = New CLS_MAESTRA().GetHeaderTableName("eFact_Addendas")
-            Dim bk As New CLS_Book With {.ConnectionString = Me.ConnectionString}
+            Dim bk As New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = Me.ConnectionString}
 
             Dim BookId As Integer = bk.GetBookId(DocRef)
 
@@ -191,7 +191,7 @@ Public Class CLS_AddendaBAL
 
             Dim HelpCliente As Integer = DefaultBooks.Client.GetOrCreateRFCHelp()
 
-            Dim AddendaInfo As CLS_BookInfo = New CLS_Book().GetBook("eFact_Addendas")
+            Dim AddendaInfo As CLS_BookInfo = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("eFact_Addendas")
 
             Dim AddendaClienteField As CLS_Template_Field_Collection = CLS_Template_Fields.FindBy(New CLS_Template_Fields() With {.FieldName = "RFC", .SectionType = "E"c, .TemplateId = AddendaInfo.TemplateId})
 
@@ -514,7 +514,7 @@ Public Class CLS_AddendaBAL
             ds.Tables("ResumenDetalle").Rows(0).Item("NumberRecord") = 0
             ds.Tables("ResumenDetalle").Rows(0).Item("NumberProduct") = 0
             ds.Tables("ResumenDetalle").Rows(0).Item("ImporteConLetra") =
-                Functions.NumeroALetra(CDbl(ds.Tables("ResumenDetalle").Rows(0).Item("Total")))
+                CoreFoundation.eBook.BusinessLayer.Functions.NumeroALetra(CDbl(ds.Tables("ResumenDetalle").Rows(0).Item("Total")))
 
             If ds.Tables("Detalle") IsNot Nothing Then
                 For i = 0 To ds.Tables("Detalle").Rows.Count - 1
@@ -714,7 +714,7 @@ Public Class CLS_AddendaBAL
                     ds.Tables("eFact_Addendas").Rows(0).Item("NumberRecord") = 0
                     ds.Tables("eFact_Addendas").Rows(0).Item("NumberProduct") = 0
                     ds.Tables("eFact_Addendas").Rows(0).Item("ImporteConLetra") =
-                        Functions.NumeroALetra(CDbl(ds.Tables("ResumenDetalle").Rows(0).Item("Total")))
+                        CoreFoundation.eBook.BusinessLayer.Functions.NumeroALetra(CDbl(ds.Tables("ResumenDetalle").Rows(0).Item("Total")))
 
                     If ds.Tables("DetalleAddenda") IsNot Nothing Then
                         For i = 0 To ds.Tables("DetalleAddenda").Rows.Count - 1
@@ -1583,7 +1583,7 @@ Public Class CLS_AddendaBAL
 
             Dim BookStructure As CLS_BookStructure
             Dim Info As New CLS_BookInfo
-            Dim Template As New CLS_Template
+            Dim Template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
 
             Dim Version As String = "4.3.0.2"
 
@@ -1617,7 +1617,7 @@ Public Class CLS_AddendaBAL
     Public Sub VerifyHelpInFieldAddendaType()
 
         Dim HelpId As Integer = CLS_AddendaTypeBAL.GetAddendaTypeHelpConfiguration()
-        Dim DocInfo As CLS_BookInfo = New CLS_Book().GetBook("eFact_Addendas")
+        Dim DocInfo As CLS_BookInfo = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook("eFact_Addendas")
         Dim Fields As New CLS_Template_Fields
         Try
             With Fields

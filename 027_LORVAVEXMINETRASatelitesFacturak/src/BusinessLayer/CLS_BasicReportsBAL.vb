@@ -238,7 +238,7 @@ Public Class CLS_BasicReportsBAL
             ' Adjuntar plantilla
             Dim AttachFile As Byte() = BasicReportsByPlaform.Platforms.Istmo.Clientes.PlantillaAdjunta.LoadFile
 
-            Dim fileBAL As New CLS_FileAttach
+            Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim attachedFile As New CLS_FileAttachInfo
 
             With attachedFile
@@ -341,7 +341,7 @@ Public Class CLS_BasicReportsBAL
             Dim AttachFile As Byte() = BasicReportsByPlaform.Platforms.Istmo.Clientes.PlantillaSinImagenAdjunta.LoadFile
 
             'Guardar archivo seleccionado
-            Dim fileBAL As New CLS_FileAttach
+            Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim attachedFile As New CLS_FileAttachInfo
 
             With attachedFile
@@ -459,7 +459,7 @@ Public Class CLS_BasicReportsBAL
 
 
             ' Guardar archivo seleccionado
-            Dim fileBAL As New CLS_FileAttach
+            Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim attachedFile As New CLS_FileAttachInfo
 
             With attachedFile
@@ -572,7 +572,7 @@ Public Class CLS_BasicReportsBAL
 
 
             ' Guardar archivo seleccionado
-            Dim fileBAL As New CLS_FileAttach
+            Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim attachedFile As New CLS_FileAttachInfo
 
             With attachedFile
@@ -671,7 +671,7 @@ Public Class CLS_BasicReportsBAL
 
 
             ' Guardar archivo seleccionado
-            Dim fileBAL As New CLS_FileAttach
+            Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim attachedFile As New CLS_FileAttachInfo
 
             With attachedFile
@@ -1357,7 +1357,7 @@ Public Class CLS_BasicReportsBAL
         If objReport.ActualizarPorChk Then
             'Adjuntar plantilla
             Dim AttachFile As Byte() = BasicReportsByPlaform.Platforms.Istmo.Clientes.FileAttachment.LoadFile
-            Dim fileBAL As New CLS_FileAttach
+            Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim attachedFile As New CLS_FileAttachInfo
 
             With attachedFile
@@ -1453,7 +1453,7 @@ Public Class CLS_BasicReportsBAL
         If objReport.ActualizarPorChk Then
             'Adjuntar plantilla
             Dim AttachFile As Byte() = BasicReportsByPlaform.Platforms.Istmo.Clientes.FileAttachmentImport.LoadFile
-            Dim fileBAL As New CLS_FileAttach
+            Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim attachedFile As New CLS_FileAttachInfo
 
             With attachedFile
@@ -1507,7 +1507,7 @@ Public Class CLS_BasicReportsBAL
                 ' attachment FileName.
                 CubeAttach = CLS_ReflectionDAO.LoadEmbeddedFileResource(cubeFilePath)
 
-                Dim fileBAL As New CLS_FileAttach
+                Dim fileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
                 Dim attachedFile As New CLS_FileAttachInfo
 
                 'Agregar archivo XML al cubo

@@ -11,7 +11,7 @@ Public Class CLS_FacturasFijasBAL
     ''' see the outcome only in whether the book now exists.
     ''' </summary>
     Public Function VerifyFacturasFijas() As Boolean
-        Dim book As New CLS_Book
+        Dim book As New CoreFoundation.eBook.BusinessLayer.CLS_Book
         ' If the book already exists, the method stops here, so repeated calls never create a
         ' second book.
         If book.ChkifBookExists(BookName) Then Exit Function
@@ -27,7 +27,7 @@ Public Class CLS_FacturasFijasBAL
         ' Without an Ingreso series there is no template to copy, so nothing is created.
         If serieInfo Is Nothing Then Exit Function
         Dim bk = book.GetBook(serieInfo.BookId)
-        Dim template As New CLS_Template(bk.TemplateId)
+        Dim template As New CoreFoundation.eBook.BusinessLayer.CLS_Template(bk.TemplateId)
         Dim result = CreateBook(BookName, "Facturas Fijas", True, template, False, EVRERA.GLOBAL.CONFIG.SystemConnectionString)
         If result > 0 Then
             Dim oOperacionDAO As New CLS_OperacionDAO

@@ -52,7 +52,7 @@ Public Class CLS_MailTemplateDAO
             Values.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Send_By_Outlook", CStr(IIf(TemplateInfo.SendByOutlook, 1, 0)), ModEnums.FieldType.Int))
             Values.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Send_Id_Report", CStr(TemplateInfo.SendIdReport), ModEnums.FieldType.Int))
 
-            Return Functions.InsertinBook(CLS_MailTemplateDAO.BookName, Values, Nothing)
+            Return CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_MailTemplateDAO.BookName, Values, Nothing)
 
         Catch ex As Exception
 
@@ -85,7 +85,7 @@ Public Class CLS_MailTemplateDAO
             Values.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Send_By_Outlook", CStr(IIf(TemplateInfo.SendByOutlook, 1, 0)), ModEnums.FieldType.Int))
             Values.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Send_Id_Report", CStr(TemplateInfo.SendIdReport), ModEnums.FieldType.Int))
 
-            Return Functions.UpdateinBook(CLS_MailTemplateDAO.BookName, Values, Nothing, TemplateInfo.Id)
+            Return CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(CLS_MailTemplateDAO.BookName, Values, Nothing, TemplateInfo.Id)
 
         Catch ex As Exception
 

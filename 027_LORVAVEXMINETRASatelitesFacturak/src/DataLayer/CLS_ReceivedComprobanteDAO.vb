@@ -61,7 +61,7 @@ Namespace DataLayer
         ''' </summary>
         Public Sub AlterTableFieldFolioNumber()
             Try
-                Dim BookInfo As CLS_BookInfo = (New CLS_Book()).GetBook(BookName)
+                Dim BookInfo As CLS_BookInfo = (New CoreFoundation.eBook.BusinessLayer.CLS_Book()).GetBook(BookName)
                 SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE {0} ALTER COLUMN [{1}] varchar(50)", BookInfo.HeaderTableName, CLS_ComprobanteInfo.const_Folio), PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Catch ex As Exception
                 Throw ex

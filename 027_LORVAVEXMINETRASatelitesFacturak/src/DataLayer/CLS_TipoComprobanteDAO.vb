@@ -571,7 +571,7 @@ Public Class CLS_TipoComprobanteDAO
             End If
 
             Dim reportStream() As Byte = My.Resources.FA_CFDi___ReportesCrystal__Comprobante_de_Pago
-            Dim FileAttachBo As New CLS_FileAttach
+            Dim FileAttachBo As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             Dim FileAttachInfo As New CLS_FileAttachInfo
             ' IdType is still 0 here only when none of the inserts above assigned it. In that case
             ' the payment-receipt row found in ListTypes supplies the Id for the attachment and

@@ -883,7 +883,7 @@ Public Class CLS_gConf_ImportVirtualDAL
             Dim CLS_Maestra = New CLS_MAESTRA()
             Dim NombreBook As String = CLS_Maestra.GetHeaderTableName("gMaestraObservaciones")
             Dim objBook As New CLS_BookInfo
-            Dim bookBAL As New CLS_Book
+            Dim bookBAL As New CoreFoundation.eBook.BusinessLayer.CLS_Book
             objBook = bookBAL.GetBook("gMaestraObservaciones")
             Dim BookId As Integer = objBook.Id
             Dim QueryINT As String = String.Format("SELECT * FROM {0} where num_doc={1}", Me.DetailTableName, ID)

@@ -305,7 +305,7 @@ Namespace DataLayer
             Dim result As Integer
 
             Dim FileAttachInfo As New CLS_FileAttachInfo
-            Dim filesDao As New CLS_FileAttach
+            Dim filesDao As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
 
             Try
                 Dim PROGRAM As String = "@Digitalizacion"

@@ -34,7 +34,7 @@ Namespace BusinessLayer.Complementos
                     .ModuleName = Minetra.App.ModuleName
                     .Name = NameStructure
                 End With
-                Dim oTemplate As New CLS_Template
+                Dim oTemplate As New CoreFoundation.eBook.BusinessLayer.CLS_Template
                 With oTemplate
                     .Description = NameStructure
                     .Fields = CreateTemplateFields()
@@ -173,7 +173,7 @@ Namespace BusinessLayer.Complementos
             Dim oTaxTypes As New ImpuestosyTipos
             ' This value becomes the HelpId of the Nombre field below.
             Dim Taxes_Help_Id As Integer = oTaxTypes.GetorCreateHelp
-            Dim oBookBAL1 As New CLS_Book
+            Dim oBookBAL1 As New CoreFoundation.eBook.BusinessLayer.CLS_Book
             Dim oBookInfo1 As CLS_BookInfo = oBookBAL1.GetBook(NameStructure)
 
 

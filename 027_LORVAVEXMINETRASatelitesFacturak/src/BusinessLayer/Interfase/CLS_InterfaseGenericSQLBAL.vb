@@ -886,7 +886,7 @@ Namespace BusinessLayer.Interfase
                                             End If
                                         End If
                                     Catch ex As Exception
-                                        Dim bitacora As New CLS_Bitacora
+                                        Dim bitacora As New CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
                                         bitacora.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, ex.Message)
                                     End Try
 

@@ -50,7 +50,7 @@ Partial Public Class CLS_ContabilizaBAL
             End If
 
 
-            Dim ConfigCuentas = (New CLS_Book()).GetBook("CXCPAG")
+            Dim ConfigCuentas = (New CoreFoundation.eBook.BusinessLayer.CLS_Book()).GetBook("CXCPAG")
             Dim ConfigCxC As New CLS_Book_Document(ConfigCuentas)
 
             ConfigCxC.SetNumDocto(1)

@@ -75,7 +75,7 @@ Namespace DataLayer.Interfaces
 
                         ' The same CLS_Book instance serves the series, branch and document-type
                         ' book checks below.
-                        Dim bookcfd As New CLS_Book
+                        Dim bookcfd As New CoreFoundation.eBook.BusinessLayer.CLS_Book
                         bookcfd.ConnectionString = FacturakConnectionString
                         ' When the row has no series, a series is filled in only if the series
                         ' book exists and holds exactly one row. With zero or several series
