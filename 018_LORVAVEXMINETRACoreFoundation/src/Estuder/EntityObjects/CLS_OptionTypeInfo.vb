@@ -30,6 +30,11 @@ Public Class CLS_OptionTypeInfo
         EElement
         ''' <summary>A process of the programs.</summary>
         Process
+        ' Members the callers name that this enumeration lacked.
+        ComprobantesFiscales
+        Executable
+        HidenOption
+        ReportesIB
     End Enum
 
 

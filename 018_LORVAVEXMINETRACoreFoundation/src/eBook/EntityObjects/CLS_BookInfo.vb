@@ -73,6 +73,20 @@ Namespace eBook.EntityObjects
             Inactive
             ''' <summary>A closed book, as the satellites create theirs: an inactive one.</summary>
             Closed = Inactive
+            ' Members the callers name that this enumeration lacked.
+            ABIERTO_DIGITALIZACION
+            Activo
+            Desarrollo
+            Disables
+            Draft
+            Hidden
+            Imprimiendo
+            Inactivo
+            Normal
+            Open
+            Producccion
+            Published
+            vgActive
         End Enum
 
         Public Property Id As Integer

@@ -38,6 +38,17 @@ Public Class CLS_ReportInfo
         ReportesInternos
         ''' <summary>A report of the records an SQL statement selects.</summary>
         Records
+        ' Members the callers name that this enumeration lacked.
+        AdHoc
+        eReportFromSQL
+        Interno
+        MainReport
+        Query
+        SQL
+        SQLQuery
+        SqlStatement
+        Standard
+        Table
     End Enum
 
     Public Property Id As Integer

@@ -25,6 +25,12 @@ Namespace eBook.EntityObjects.InternalBooks
             CLS_iBookManager
             frmDashboard
             RelacionB
+            ' Members the callers name that this enumeration lacked.
+            CONSPAGOS
+            CONSTANCIAS
+            DocumentBooks
+            Polizas
+            SubSet
         End Enum
 
         ''' <summary>
@@ -45,6 +51,11 @@ Namespace eBook.EntityObjects.InternalBooks
             CmdProcedimientos
             btnDashBoardsSAT
             Pagos
+            ' Members the callers name that this enumeration lacked.
+            Documentos
+            Screen
+            SubLibro
+            Subsets
         End Enum
 
         ''' <summary>
@@ -60,6 +71,14 @@ Namespace eBook.EntityObjects.InternalBooks
             ''' <summary>An outside program, as the satellites name it.</summary>
             ExternalProgramExe = Exe
             Program = Exe
+            ' Members the callers name that this enumeration lacked.
+            Executable
+            Execute_Package
+            Generic
+            Interno
+            Minetra
+            [Option]
+            Reporte
         End Enum
 
 #Region "Campos - Constantes"

@@ -12,6 +12,13 @@ Namespace eBook.EntityObjects.InternalBooks
             FomratoCrystalReports = 0
             Reporte = 1
             Bitacora = 2
+            ' Members the callers name that this enumeration lacked.
+            Book = 3
+            eTable = 4
+            GuardataView = 5
+            Interno = 6
+            Report = 7
+            View = 8
         End Enum
 
         ''' <summary>Whether a file is generated from the subset.</summary>
