@@ -1184,4 +1184,88 @@ Public Class CLS_ComprobanteInfo
 
 #End Region
 
+    ' Column names of the receipts' table, read through the data layer's _CLS_ComprobanteInfo.
+    Public Const k_AcuseCancelado As String = "AcuseCancelado"
+    Public Const k_AgrupacionId As String = "AgrupacionId"
+    Public Const k_CancelledOn As String = "CancelledOn"
+    Public Const k_CancelledOnSAT As String = "CancelledOnSAT"
+    Public Const k_CertificadoSAT As String = "CertificadoSAT"
+    Public Const k_CertificateSerialNumber As String = "CertificateSerialNumber"
+    Public Const k_CFDXML As String = "CFDXML"
+    Public Const k_ClaveCliente As String = "ClaveCliente"
+    Public Const k_ComprobanteBookId As String = "ComprobanteBookId"
+    Public Const k_CreatedOn As String = "CreatedOn"
+    Public Const k_Departamento As String = "Departamento"
+    Public Const k_DigitalSeal As String = "DigitalSeal"
+    Public Const k_Email As String = "Email"
+    Public Const k_EmisorClave As String = "EmisorClave"
+    Public Const k_EmisorName As String = "EmisorName"
+    Public Const k_EmisorRFC As String = "EmisorRFC"
+    Public Const k_EstadoPagado As String = "EstadoPagado"
+    Public Const k_EstatusCancelacion As String = "EstatusCancelacion"
+    Public Const k_EstatusRelacion As String = "EstatusRelacion"
+    Public Const k_EstatusSAT As String = "EstatusSAT"
+    Public Const k_FechaActualizacionSAT As String = "FechaActualizacionSAT"
+    Public Const k_FechaTimbrado As String = "FechaTimbrado"
+    Public Const k_FieldName As String = "FieldName"
+    Public Const k_FolioApprovalNumber As String = "FolioApprovalNumber"
+    Public Const k_FolioApprovalYear As String = "FolioApprovalYear"
+    Public Const k_FolioCancelacion As String = "FolioCancelacion"
+    Public Const k_FolioNumber As String = "FolioNumber"
+    Public Const k_FolioSeries As String = "FolioSeries"
+    Public Const k_Id As String = "Id"
+    Public Const k_IDCliente As String = "IDCliente"
+    Public Const k_InvoiceDate As String = "InvoiceDate"
+    Public Const k_IsCancelled As String = "IsCancelled"
+    Public Const k_IsCancelledInGuardata As String = "IsCancelledInGuardata"
+    Public Const k_isCancelledSAT As String = "isCancelledSAT"
+    Public Const k_IsInGuardata As String = "IsInGuardata"
+    Public Const k_IsPaid As String = "IsPaid"
+    Public Const k_IsProgramado As String = "IsProgramado"
+    Public Const k_IsrRetenido As String = "IsrRetenido"
+    Public Const k_IsSent As String = "IsSent"
+    Public Const k_IsValid As String = "IsValid"
+    Public Const k_Iva As String = "Iva"
+    Public Const k_IvaRetenido As String = "IvaRetenido"
+    Public Const k_LugarExpedicion As String = "LugarExpedicion"
+    Public Const k_Moneda As String = "Moneda"
+    Public Const k_MonedaPesos As String = "MonedaPesos"
+    Public Const k_NumeroControl As String = "NumeroControl"
+    Public Const k_OperationBookId As String = "OperationBookId"
+    Public Const k_OperationId As String = "OperationId"
+    Public Const k_OperationType As String = "OperationType"
+    Public Const k_OriginalString As String = "OriginalString"
+    Public Const k_PaidOn As String = "PaidOn"
+    Public Const k_Paridad As String = "Paridad"
+    Public Const k_PDFFile As String = "PDFFile"
+    Public Const k_PSECFDI As String = "PSECFDI"
+    Public Const k_PSECFDICAN As String = "PSECFDICAN"
+    Public Const k_ReceptorName As String = "ReceptorName"
+    Public Const k_ReceptorRfc As String = "ReceptorRfc"
+    Public Const k_SerieId As String = "SerieId"
+    Public Const k_SubTotal As String = "SubTotal"
+    Public Const k_Sucursal As String = "Sucursal"
+    Public Const k_TimbreDigital As String = "TimbreDigital"
+    Public Const k_Total As String = "Total"
+    Public Const k_TotalEnLetras As String = "TotalEnLetras"
+    Public Const k_UUID As String = "UUID"
+    Public Const k_Version As String = "Version"
+    Public Const BookName As String = "BookName"
+    Public Const const_EmisorRFC As String = "const_EmisorRFC"
+    Public Const const_Folio As String = "const_Folio"
+    Public Const const_Serie As String = "const_Serie"
+    Public Const const_UUID As String = "const_UUID"
+    Public Enum eComprobanteType
+        Factura
+    End Enum
+    Public Enum ePSECFDI
+        Ecodex
+        EcomercioDigital
+        Edicom
+        ePlanning
+        FacturacionModerna
+        InvoiceOne
+        Konesh
+        SF
+    End Enum
 End Class

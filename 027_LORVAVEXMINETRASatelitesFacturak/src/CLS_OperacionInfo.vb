@@ -42,7 +42,7 @@ Public Class CLS_OperacionInfo
     Protected m_Pago As String
     Protected m_cvectacontable As String
 
-    Protected m_CCE As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+    Protected m_CCE As List(Of Entity.CLS_ComercioExteriorInfo)
     Protected m_Saldo As Decimal
     Protected m_Liquidado As Decimal
     Protected m_GenPago As Boolean
@@ -1419,11 +1419,11 @@ Public Class CLS_OperacionInfo
     ''' <summary>
     ''' Starts as Nothing rather than an empty list. The getter returns the stored list itself.
     ''' </summary>
-    Property CCE() As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+    Property CCE() As List(Of Entity.CLS_ComercioExteriorInfo)
         Get
             Return Me.m_CCE
         End Get
-        Set(value As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo))
+        Set(value As List(Of Entity.CLS_ComercioExteriorInfo))
             Me.m_CCE = value
         End Set
     End Property
@@ -1817,5 +1817,90 @@ Public Class CLS_OperacionInfo
             Public Const FHAFacturaOriginalRefact As String = "FHAFacturaOriginalRefact"
 
         End Class
+    End Class
+    Public NotInheritable Class EnumFieldsHead
+        Public NotInheritable Class AgenteClave : Public Const Caption As String = "AgenteClave" : End Class
+        Public NotInheritable Class AgenteNombre : Public Const Caption As String = "AgenteNombre" : End Class
+        Public NotInheritable Class CastigoImporte : Public Const Caption As String = "CastigoImporte" : End Class
+        Public NotInheritable Class CastigoPorciento : Public Const Caption As String = "CastigoPorciento" : End Class
+        Public NotInheritable Class Cliente_Calle : Public Const Caption As String = "Cliente_Calle" : End Class
+        Public NotInheritable Class Cliente_Clave : Public Const Caption As String = "Cliente_Clave" : End Class
+        Public NotInheritable Class Cliente_CodigoPostal : Public Const Caption As String = "Cliente_CodigoPostal" : End Class
+        Public NotInheritable Class Cliente_Colonia : Public Const Caption As String = "Cliente_Colonia" : End Class
+        Public NotInheritable Class Cliente_Email : Public Const Caption As String = "Cliente_Email" : End Class
+        Public NotInheritable Class Cliente_Estado : Public Const Caption As String = "Cliente_Estado" : End Class
+        Public NotInheritable Class Cliente_Localidad : Public Const Caption As String = "Cliente_Localidad" : End Class
+        Public NotInheritable Class Cliente_Municipio : Public Const Caption As String = "Cliente_Municipio" : End Class
+        Public NotInheritable Class Cliente_NoExterior : Public Const Caption As String = "Cliente_NoExterior" : End Class
+        Public NotInheritable Class Cliente_NoInterior : Public Const Caption As String = "Cliente_NoInterior" : End Class
+        Public NotInheritable Class Cliente_NombreComercial : Public Const Caption As String = "Cliente_NombreComercial" : End Class
+        Public NotInheritable Class Cliente_NumCliente : Public Const Caption As String = "Cliente_NumCliente" : End Class
+        Public NotInheritable Class Cliente_Pais : Public Const Caption As String = "Cliente_Pais" : End Class
+        Public NotInheritable Class Cliente_RazonSocial : Public Const Caption As String = "Cliente_RazonSocial" : End Class
+        Public NotInheritable Class Cliente_Rfc : Public Const Caption As String = "Cliente_Rfc" : End Class
+        Public NotInheritable Class CondicionesPago : Public Const Caption As String = "CondicionesPago" : End Class
+        Public NotInheritable Class DescuentoEspecialImporte : Public Const Caption As String = "DescuentoEspecialImporte" : End Class
+        Public NotInheritable Class DescuentoEspecialPorciento : Public Const Caption As String = "DescuentoEspecialPorciento" : End Class
+        Public NotInheritable Class DescuentoImporte : Public Const Caption As String = "DescuentoImporte" : End Class
+        Public NotInheritable Class DescuentoPorciento : Public Const Caption As String = "DescuentoPorciento" : End Class
+        Public NotInheritable Class EntregarA_Colonia : Public Const Caption As String = "EntregarA_Colonia" : End Class
+        Public NotInheritable Class EntregarA_Estado : Public Const Caption As String = "EntregarA_Estado" : End Class
+        Public NotInheritable Class EntregarA_NombreComercial : Public Const Caption As String = "EntregarA_NombreComercial" : End Class
+        Public NotInheritable Class EntregarA_RazonSocial : Public Const Caption As String = "EntregarA_RazonSocial" : End Class
+        Public NotInheritable Class ExpedidoEn_Calle : Public Const Caption As String = "ExpedidoEn_Calle" : End Class
+        Public NotInheritable Class ExpedidoEn_Colonia : Public Const Caption As String = "ExpedidoEn_Colonia" : End Class
+        Public NotInheritable Class ExpedidoEn_CP : Public Const Caption As String = "ExpedidoEn_CP" : End Class
+        Public NotInheritable Class ExpedidoEn_Estado : Public Const Caption As String = "ExpedidoEn_Estado" : End Class
+        Public NotInheritable Class ExpedidoEn_Localidad : Public Const Caption As String = "ExpedidoEn_Localidad" : End Class
+        Public NotInheritable Class ExpedidoEn_Municipio : Public Const Caption As String = "ExpedidoEn_Municipio" : End Class
+        Public NotInheritable Class ExpedidoEn_NoExterior : Public Const Caption As String = "ExpedidoEn_NoExterior" : End Class
+        Public NotInheritable Class ExpedidoEn_NoInterior : Public Const Caption As String = "ExpedidoEn_NoInterior" : End Class
+        Public NotInheritable Class ExpedidoEn_Nombre : Public Const Caption As String = "ExpedidoEn_Nombre" : End Class
+        Public NotInheritable Class ExpedidoEn_Pais : Public Const Caption As String = "ExpedidoEn_Pais" : End Class
+        Public NotInheritable Class ExpedidoEn_Referencia : Public Const Caption As String = "ExpedidoEn_Referencia" : End Class
+        Public NotInheritable Class ExtraNumerico1 : Public Const Caption As String = "ExtraNumerico1" : End Class
+        Public NotInheritable Class ExtraNumerico10 : Public Const Caption As String = "ExtraNumerico10" : End Class
+        Public NotInheritable Class ExtraNumerico2 : Public Const Caption As String = "ExtraNumerico2" : End Class
+        Public NotInheritable Class ExtraNumerico3 : Public Const Caption As String = "ExtraNumerico3" : End Class
+        Public NotInheritable Class ExtraNumerico4 : Public Const Caption As String = "ExtraNumerico4" : End Class
+        Public NotInheritable Class ExtraNumerico5 : Public Const Caption As String = "ExtraNumerico5" : End Class
+        Public NotInheritable Class ExtraNumerico6 : Public Const Caption As String = "ExtraNumerico6" : End Class
+        Public NotInheritable Class ExtraNumerico7 : Public Const Caption As String = "ExtraNumerico7" : End Class
+        Public NotInheritable Class ExtraNumerico8 : Public Const Caption As String = "ExtraNumerico8" : End Class
+        Public NotInheritable Class ExtraNumerico9 : Public Const Caption As String = "ExtraNumerico9" : End Class
+        Public NotInheritable Class FalsoManejoImporte : Public Const Caption As String = "FalsoManejoImporte" : End Class
+        Public NotInheritable Class FalsoManejoPorciento : Public Const Caption As String = "FalsoManejoPorciento" : End Class
+        Public NotInheritable Class FormaPago : Public Const Caption As String = "FormaPago" : End Class
+        Public NotInheritable Class IepsImporte : Public Const Caption As String = "IepsImporte" : End Class
+        Public NotInheritable Class IepsPorciento : Public Const Caption As String = "IepsPorciento" : End Class
+        Public NotInheritable Class MetodoPago : Public Const Caption As String = "MetodoPago" : End Class
+        Public NotInheritable Class Moneda : Public Const Caption As String = "Moneda" : End Class
+        Public NotInheritable Class MotivoDescuento : Public Const Caption As String = "MotivoDescuento" : End Class
+        Public NotInheritable Class NumCtaPago : Public Const Caption As String = "NumCtaPago" : End Class
+        Public NotInheritable Class NumeroControl : Public Const Caption As String = "NumeroControl" : End Class
+        Public NotInheritable Class NumeroOrden : Public Const Caption As String = "NumeroOrden" : End Class
+        Public NotInheritable Class NumeroRemision : Public Const Caption As String = "NumeroRemision" : End Class
+        Public NotInheritable Class Observaciones1 : Public Const Caption As String = "Observaciones1" : End Class
+        Public NotInheritable Class Observaciones10 : Public Const Caption As String = "Observaciones10" : End Class
+        Public NotInheritable Class Observaciones2 : Public Const Caption As String = "Observaciones2" : End Class
+        Public NotInheritable Class Observaciones3 : Public Const Caption As String = "Observaciones3" : End Class
+        Public NotInheritable Class Observaciones4 : Public Const Caption As String = "Observaciones4" : End Class
+        Public NotInheritable Class Observaciones5 : Public Const Caption As String = "Observaciones5" : End Class
+        Public NotInheritable Class Observaciones6 : Public Const Caption As String = "Observaciones6" : End Class
+        Public NotInheritable Class Observaciones7 : Public Const Caption As String = "Observaciones7" : End Class
+        Public NotInheritable Class Observaciones8 : Public Const Caption As String = "Observaciones8" : End Class
+        Public NotInheritable Class Observaciones9 : Public Const Caption As String = "Observaciones9" : End Class
+        Public NotInheritable Class Ruta : Public Const Caption As String = "Ruta" : End Class
+        Public NotInheritable Class Subtotal : Public Const Caption As String = "Subtotal" : End Class
+        Public NotInheritable Class SumaHoja : Public Const Caption As String = "SumaHoja" : End Class
+        Public NotInheritable Class SumaOfertas : Public Const Caption As String = "SumaOfertas" : End Class
+        Public NotInheritable Class TasaIva : Public Const Caption As String = "TasaIva" : End Class
+        Public NotInheritable Class TotalGravado0 : Public Const Caption As String = "TotalGravado0" : End Class
+        Public NotInheritable Class TotalGravado10 : Public Const Caption As String = "TotalGravado10" : End Class
+        Public NotInheritable Class TotalGravado15 : Public Const Caption As String = "TotalGravado15" : End Class
+        Public NotInheritable Class TotalImporte : Public Const Caption As String = "TotalImporte" : End Class
+        Public NotInheritable Class TotalIva : Public Const Caption As String = "TotalIva" : End Class
+        Public NotInheritable Class TotalIva10 : Public Const Caption As String = "TotalIva10" : End Class
+        Public NotInheritable Class TotalIva15 : Public Const Caption As String = "TotalIva15" : End Class
     End Class
 End Class

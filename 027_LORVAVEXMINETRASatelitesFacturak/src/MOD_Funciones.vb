@@ -9,6 +9,8 @@ Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects
 
 Public Module MOD_Funciones
+    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    Private Const WITH_UPDATE_CLAUSE As String = "WITH_UPDATE_CLAUSE"
 
     Public Function GetHeaderTableNameConcentrador(ByVal BookName As String, ByVal conString As String) As String
 
@@ -478,11 +480,11 @@ Public Module MOD_Funciones
 
         Try
 
-            Dim BookEbook As New CLS_Book With {.ConnectionString = ConnectionString}
+            Dim BookEbook As New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = ConnectionString}
 
             If Not BookEbook.ChkifBookExists(BookName) Then
                 'Crear Template
-                Dim TemplateEbook As New CLS_Template
+                Dim TemplateEbook As New CoreFoundation.eBook.BusinessLayer.CLS_Template
                 Dim TemplateId As Integer
 
                 With TemplateEbook
@@ -523,13 +525,13 @@ Public Module MOD_Funciones
     ''' <param name="Template"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function CreateBook(ByVal BookName As String, ByVal Description As String, ByVal IsForModule As Boolean, ByVal Template As CLS_Template, ByVal Interno As Boolean, ByVal ConnectionString As String) As Integer
+    Public Function CreateBook(ByVal BookName As String, ByVal Description As String, ByVal IsForModule As Boolean, ByVal Template As CoreFoundation.eBook.BusinessLayer.CLS_Template, ByVal Interno As Boolean, ByVal ConnectionString As String) As Integer
 
-        Dim objBook As CLS_Book
+        Dim objBook As CoreFoundation.eBook.BusinessLayer.CLS_Book
         Dim newbookInfo As CoreFoundation.eBook.EntityObjects.CLS_BookInfo
 
         Try
-            objBook = New CLS_Book With {.ConnectionString = ConnectionString}
+            objBook = New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = ConnectionString}
 
             If Not objBook.ChkifBookExists(BookName) Then
                 ' The template must already be saved, i.e. have an Id above 0.
@@ -579,7 +581,7 @@ Public Module MOD_Funciones
     Public Function CreateBookOnlyWithFixedFields(ByVal BookName As String, ByVal Description As String, ByVal IsMonthlyBook As Boolean, ByVal TemplateId As Integer, ByVal ConnectionString As String) As Integer
 
         Try
-            Dim objBook As New CLS_Book With {.ConnectionString = ConnectionString}
+            Dim objBook As New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = ConnectionString}
 
             If Not objBook.ChkifBookExists(BookName) Then
                 If TemplateId > 0 Then

@@ -15,6 +15,9 @@ Imports LORVAVEX.EVRERA.EntityObjects
 Namespace Business
 
 	Public Class CLS_CFDITipoRelacionBAL
+	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
+	    Private Const GetCatalogoTipoRelacionXlsx As String = "GetCatalogoTipoRelacionXlsx"
 		Public Const m_Version As String = "4.4.5.9"
 		Public Const m_BookName As String = "CFDITipoRelacion"
 		Private mDAL As CLS_CFDITipoRelacionDAL
@@ -95,7 +98,7 @@ Namespace Business
 				book.Name = "Book_" + m_BookName
 				book.HeaderTableName = "Book_" + m_BookName
 
-				Dim template As New CLS_Template
+				Dim template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
 				template.Description = "Book_" + m_BookName
 				template.Fields = GetTemplateFieldCollection()
 				template.Version = "Template_" + m_BookName
@@ -164,5 +167,7 @@ Namespace Business
 		End Function
 
 
+	    ''' <summary>The kinds of document of the SAT catalogue rows.</summary>
+	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = "Comprobante" : End Class
 	End Class
 End Namespace

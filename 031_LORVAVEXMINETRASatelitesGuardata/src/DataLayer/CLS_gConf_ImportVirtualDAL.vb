@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports LORVAVEX.EVRERA.DataAccess
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 Imports LORVAVEX.EVRERA
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK
@@ -9,7 +9,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 
-Namespace DataLayer
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Public Class CLS_gConf_ImportVirtualDAL
 
 #Region " Constructor "
@@ -883,7 +883,7 @@ Public Class CLS_gConf_ImportVirtualDAL
             Dim CLS_Maestra = New CLS_MAESTRA()
             Dim NombreBook As String = CLS_Maestra.GetHeaderTableName("gMaestraObservaciones")
             Dim objBook As New CLS_BookInfo
-            Dim bookBAL As New CLS_Book
+            Dim bookBAL As New CoreFoundation.eBook.BusinessLayer.CLS_Book
             objBook = bookBAL.GetBook("gMaestraObservaciones")
             Dim BookId As Integer = objBook.Id
             Dim QueryINT As String = String.Format("SELECT * FROM {0} where num_doc={1}", Me.DetailTableName, ID)

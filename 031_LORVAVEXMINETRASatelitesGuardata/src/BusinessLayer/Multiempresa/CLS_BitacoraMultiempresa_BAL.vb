@@ -1,9 +1,9 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Multiempresa
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Multiempresa
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Guardata.Multiempresa
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entities.Guardata.Multiempresa
 
-Namespace BusinessLayer.Multiempresa
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Multiempresa
 
 Public Class CLS_BitacoraMultiempresa_BAL
     Public Const BookName As String = "BitacoraMultiempresa"
@@ -427,7 +427,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
     Public Function GetOrCreateReporteBitacoraDet() As Integer
         Dim ReportId As Integer = 0
 
-        Dim BitacoraDAL As New Satelites.Guardata.Core.DataLayer.Multiempresa.CLS_BitacoraMultimepresa_DAL
+        Dim BitacoraDAL As New Global.LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Guardata.Multiempresa.CLS_BitacoraMultimepresa_DAL
         ' This detail query gets no table-name substitution and comes from a new DAL, not the one
         ' set through ConnectionString.
         Dim ReportStatement As String = BitacoraDAL.GetQueryBitacoraByExecuteDet()
