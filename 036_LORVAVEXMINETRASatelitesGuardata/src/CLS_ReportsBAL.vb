@@ -1,6 +1,7 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Namespace BusinessLayer
 ''' <summary>
 ''' Registers the report definitions and filter helpers behind the Visor SAT and Visores SAT
 ''' dashboards. The report name constants are keys for GetOrCreateReport and are also spliced into
@@ -538,3 +539,4 @@ Public Class CLS_ReportsBAL
 #End Region
 
 End Class
+End Namespace

@@ -4,6 +4,7 @@ Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Namespace BusinessLayer
 
 ''' <summary>
 ''' Business layer for the monthly SAT viewer book. Data calls go straight to CLS_VisoresSATDAL,
@@ -794,3 +795,4 @@ Public Class CLS_VisoresSATBAL
     End Function
 
 End Class
+End Namespace

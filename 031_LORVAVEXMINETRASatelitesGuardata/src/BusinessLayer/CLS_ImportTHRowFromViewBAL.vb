@@ -30,7 +30,7 @@ Public Class CLS_ImportTHRowFromViewBAL
     ''' error while reading, such as a missing column or a failed conversion, gives Nothing, so
     ''' callers must check for both.
     ''' </summary>
-    Public Function ImportRowFromView(RowFromView As DataRow, TypeView As EntityObjects.CLS_ImportTHFromView_Info.Vistas) As List(Of EntityObjects.CLS_gMaestraInfo)
+    Public Function ImportRowFromView(RowFromView As DataRow, TypeView As Facturak.Entity.CLS_ImportTHFromView_Info.Vistas) As List(Of Facturak.Entity.CLS_gMaestraInfo)
         Dim listEMaestra As New List(Of EntityObjects.CLS_gMaestraInfo)
         Dim RegistrosConformes As Boolean = True
         If RowFromView IsNot Nothing Then

@@ -238,7 +238,7 @@ Namespace BusinessLayer
             Next
             Return Dt
         End Function
-        Private Function GetDescuento33(ByVal Comprobante As Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante) As Decimal
+        Private Function GetDescuento33(ByVal Comprobante As Global.LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante) As Decimal
             Dim Descuento As Double = Comprobante.Descuento
             ' Concept discounts are summed only when the header discount is zero, so they are
             ' never counted twice. Example: header 0 with concepts 10.5 and 4 gives 14.5. Zero or
@@ -250,7 +250,7 @@ Namespace BusinessLayer
             End If
             Return Descuento
         End Function
-        Private Function GetDescuento32(ByVal Comprobante As Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante) As Decimal
+        Private Function GetDescuento32(ByVal Comprobante As Global.LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante) As Decimal
             ' Version 3.2 uses only the header discount.
             Dim Descuento As Double = Comprobante.descuento
             Return Descuento

@@ -501,7 +501,7 @@ Namespace BusinessLayer
         ''' true, IsFactrua wins and the result is "Clientes". When neither is true, the call
         ''' throws.
         ''' </summary>
-        Public Function GetComprobanteOrigen3_3(ByVal Comprobante As cfdv3_3.Comprobante) As String
+        Public Function GetComprobanteOrigen3_3(ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As String
             Try
                 Dim IsFactrua As Boolean = Me.IsFactrua3_3(Comprobante)
                 Dim IsValidaNet As Boolean = Me.IsValidaNet3_3(Comprobante)
@@ -529,7 +529,7 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Same rule as GetComprobanteOrigen3_3, for 3.2 documents.
         ''' </summary>
-        Public Function GetComprobanteOrigen(ByVal Comprobante As Core.EntityObjects.cfdv3_2.Comprobante) As String
+        Public Function GetComprobanteOrigen(ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As String
             Try
                 Dim IsFactrua As Boolean = Me.IsFactrua(Comprobante)
                 Dim IsValidaNet As Boolean = Me.IsValidaNet(Comprobante)
@@ -557,7 +557,7 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Same rule as GetComprobanteOrigen3_3, for 2.2 documents.
         ''' </summary>
-        Public Function GetComprobanteOrigen2_2(ByVal Comprobante As cfdv2_2.Comprobante) As String
+        Public Function GetComprobanteOrigen2_2(ByVal Comprobante As Facturak.EntityObjects.cfdv2_2.Comprobante) As String
             Try
                 Dim IsFactrua As Boolean = Me.IsFactrua2_2(Comprobante)
                 Dim IsValidaNet As Boolean = Me.IsValidaNet2_2(Comprobante)

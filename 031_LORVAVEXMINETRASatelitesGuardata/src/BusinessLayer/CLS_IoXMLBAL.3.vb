@@ -11,7 +11,7 @@ Namespace BusinessLayer
         ''' FacturakInfo. CompanyList is used when set; otherwise the list is loaded through
         ''' CLS_ComConBAL.
         ''' </summary>
-        Private Function IsFactrua(ByVal Comprobante As cfdv3_2.Comprobante) As Boolean
+        Private Function IsFactrua(ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As Boolean
             Dim CompaniesCFDIBAL As New CLS_ComConBAL
             Dim FacturakCompanies As New List(Of CLS_CompConInfo)
             FacturakCompanies = If(CompanyList IsNot Nothing, CompanyList, CompaniesCFDIBAL.GetEntityObjects())
@@ -41,7 +41,7 @@ Namespace BusinessLayer
         ''' Unlike the 3.2 and 3.3 versions, this one ignores CompanyList and always loads the
         ''' companies through CLS_ComConBAL.
         ''' </summary>
-        Private Function IsFactrua2_2(ByVal Comprobante As cfdv2_2.Comprobante) As Boolean
+        Private Function IsFactrua2_2(ByVal Comprobante As Facturak.EntityObjects.cfdv2_2.Comprobante) As Boolean
             Dim CompaniesCFDIBAL As New CLS_ComConBAL
             Dim FacturakCompanies As New List(Of CLS_CompConInfo)
             FacturakCompanies = CompaniesCFDIBAL.GetEntityObjects()
@@ -60,7 +60,7 @@ Namespace BusinessLayer
             Return False
         End Function
 
-        Private Function IsFactrua3_3(ByVal Comprobante As cfdv3_3.Comprobante) As Boolean
+        Private Function IsFactrua3_3(ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As Boolean
             Dim CompaniesCFDIBAL As New CLS_ComConBAL
             Dim FacturakCompanies As New List(Of CLS_CompConInfo)
             FacturakCompanies = If(CompanyList IsNot Nothing, CompanyList, CompaniesCFDIBAL.GetEntityObjects())
@@ -83,7 +83,7 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Same check as IsFactrua, applied to the receiver RFC instead of the issuer.
         ''' </summary>
-        Private Function IsValidaNet(ByVal Comprobante As cfdv3_2.Comprobante) As Boolean
+        Private Function IsValidaNet(ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As Boolean
             Dim CompaniesCFDIBAL As New CLS_ComConBAL
             Dim FacturakCompanies As New List(Of CLS_CompConInfo)
             FacturakCompanies = If(CompanyList IsNot Nothing, CompanyList, CompaniesCFDIBAL.GetEntityObjects())
@@ -106,7 +106,7 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Ignores CompanyList and always loads the companies through CLS_ComConBAL.
         ''' </summary>
-        Private Function IsValidaNet2_2(ByVal Comprobante As cfdv2_2.Comprobante) As Boolean
+        Private Function IsValidaNet2_2(ByVal Comprobante As Facturak.EntityObjects.cfdv2_2.Comprobante) As Boolean
             Dim CompaniesCFDIBAL As New CLS_ComConBAL
             Dim FacturakCompanies As New List(Of CLS_CompConInfo)
             FacturakCompanies = CompaniesCFDIBAL.GetEntityObjects()
@@ -125,7 +125,7 @@ Namespace BusinessLayer
             Return False
         End Function
 
-        Private Function IsValidaNet3_3(ByVal Comprobante As cfdv3_3.Comprobante) As Boolean
+        Private Function IsValidaNet3_3(ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As Boolean
             Dim CompaniesCFDIBAL As New CLS_ComConBAL
             Dim FacturakCompanies As New List(Of CLS_CompConInfo)
             FacturakCompanies = If(CompanyList IsNot Nothing, CompanyList, CompaniesCFDIBAL.GetEntityObjects())
@@ -149,7 +149,7 @@ Namespace BusinessLayer
         ''' Sets ISHPorcentaje and ISHImporte from the local-tax complement. If no ISH row is found,
         ''' both fields keep their earlier values. If several rows match, the last one wins.
         ''' </summary>
-        Public Sub SetImpuestoISH(ByRef gMaestraInfo As CLS_gMaestraInfo, ByVal Comprobante As cfdv3_2.Comprobante)
+        Public Sub SetImpuestoISH(ByRef gMaestraInfo As CLS_gMaestraInfo, ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante)
             Dim complemtnoCount As Integer = Comprobante.Complemento.Any.Count
 
             ' The bound is inclusive, so this loop runs Count + 1 times over the same nodes. Every
@@ -188,7 +188,7 @@ Namespace BusinessLayer
             Next
         End Sub
 
-        Public Sub SetImpuestoISH(ByRef gMaestraInfo As CLS_gMaestraInfo, ByVal Comprobante As cfdv3_3.Comprobante)
+        Public Sub SetImpuestoISH(ByRef gMaestraInfo As CLS_gMaestraInfo, ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante)
             Dim complemtnoCount As Integer = Comprobante.Complemento.Any.Count
 
             For i As Integer = 0 To complemtnoCount
@@ -224,7 +224,7 @@ Namespace BusinessLayer
         ''' IdComprobante is the value passed in. Returns an empty list when there is no local-tax
         ''' complement.
         ''' </summary>
-        Public Function GetRetencionesLocales33(ByVal IdComprobante As Integer, ByVal Comprobante As cfdv3_3.Comprobante) As List(Of CLS_gRetencionesInfo)
+        Public Function GetRetencionesLocales33(ByVal IdComprobante As Integer, ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As List(Of CLS_gRetencionesInfo)
             Try
 
                 Dim RetencionesLocales As New List(Of CLS_gRetencionesInfo)
@@ -271,7 +271,7 @@ Namespace BusinessLayer
         ''' Returns one "DERSAN" entry for each sanitation-fee row in any TrasladosLocales element.
         ''' The stored name is always "DERSAN", even when the XML uses the full name.
         ''' </summary>
-        Public Function GetTrasladosLocales33(ByVal IdComprobante As Integer, ByVal Comprobante As cfdv3_3.Comprobante) As List(Of CLS_gTrasladosInfo)
+        Public Function GetTrasladosLocales33(ByVal IdComprobante As Integer, ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As List(Of CLS_gTrasladosInfo)
             Try
 
                 Dim TrasladosLocales As New List(Of CLS_gTrasladosInfo)
@@ -326,7 +326,7 @@ Namespace BusinessLayer
         ''' Same as GetTrasladosLocales33 but for 3.2 invoices. Importe must be present and
         ''' convertible to Decimal, or the call fails with the wrapped exception.
         ''' </summary>
-        Public Function GetTrasladosLocales32(ByVal IdComprobante As Integer, ByVal Comprobante As cfdv3_2.Comprobante) As List(Of CLS_gTrasladosInfo)
+        Public Function GetTrasladosLocales32(ByVal IdComprobante As Integer, ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As List(Of CLS_gTrasladosInfo)
             Try
 
                 Dim TrasladosLocales As New List(Of CLS_gTrasladosInfo)

@@ -157,7 +157,7 @@ Partial Public Class CLS_IoXMLBAL
     ''' <summary>
     ''' Retorno un objeto con el encabezado del comprobante
     ''' </summary>
-    Public Shared Function CreategComprobanteObject(ByVal gComprobanteInfo As CLS_gComprobanteInfo, ByVal Comprobante As cfdv3_2.Comprobante, ByVal FullFileName As String) As CLS_gComprobanteInfo
+    Public Shared Function CreategComprobanteObject(ByVal gComprobanteInfo As CLS_gComprobanteInfo, ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante, ByVal FullFileName As String) As CLS_gComprobanteInfo
         ' Builds the invoice record from a version 3.2 file, using the Comprobante the caller
         ' already parsed. Stamp data is read from the DataSet. A file without TimbreFiscalDigital
         ' throws instead of returning a partial record.

@@ -24,7 +24,7 @@ Partial Public Class CLS_IoXMLBAL
     ''' digital stamp. Returns True for a payroll receipt and False after rewriting CFDXML; null
     ''' input or empty XML throws, wrapped with a prefixed message.
     ''' </summary>
-    Public Function RemoveComplementosNode(ByRef ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo) As Boolean
+    Public Function RemoveComplementosNode(ByRef ComprobanteInfo As Facturak.CLS_ComprobanteInfo) As Boolean
         Try
             If ComprobanteInfo IsNot Nothing AndAlso Not String.IsNullOrEmpty(ComprobanteInfo.CFDXML) Then
                 Dim XmlDoc As New XmlDocument()

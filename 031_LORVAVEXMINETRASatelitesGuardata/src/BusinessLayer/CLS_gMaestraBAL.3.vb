@@ -11,9 +11,9 @@ Partial Public Class CLS_gMaestraBAL
     ''' selects the Guardata name; any other value selects AuditaNET.
     ''' </summary>
     Public Function GetOrCreateGetGenericRecibosDuplicados(ByVal Satellite As Integer,
-                                                   ByVal FieldsMaestra As EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                   ByVal FieldsComprobante As EntityObjects.CLS_gComprobanteInfo.FieldNames,
-                                                   ByVal FieldsRecibo As EntityObjects.CLS_ReciboInfo.FieldNames) As Integer
+                                                   ByVal FieldsMaestra As Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                   ByVal FieldsComprobante As Facturak.Entity.CLS_gComprobanteInfo.FieldNames,
+                                                   ByVal FieldsRecibo As Facturak.Entity.CLS_ReciboInfo.FieldNames) As Integer
         Dim oResponse As Integer = 0
         Dim oMaestraDAL As New CNCBASE.CLS_MAESTRA
 
@@ -64,9 +64,9 @@ Partial Public Class CLS_gMaestraBAL
     End Function
 
     Public Function GetOrCreateGetGenericGetNominaExcel(ByVal Satellite As Integer,
-                                                   ByVal FieldsMaestra As EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                   ByVal FieldsComprobante As EntityObjects.CLS_gComprobanteInfo.FieldNames,
-                                                   ByVal FieldsRecibo As EntityObjects.CLS_ReciboInfo.FieldNames) As Integer
+                                                   ByVal FieldsMaestra As Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                   ByVal FieldsComprobante As Facturak.Entity.CLS_gComprobanteInfo.FieldNames,
+                                                   ByVal FieldsRecibo As Facturak.Entity.CLS_ReciboInfo.FieldNames) As Integer
         Dim oResponse As Integer = 0
         Dim oMaestraDAL As New CNCBASE.CLS_MAESTRA
 
@@ -115,9 +115,9 @@ Partial Public Class CLS_gMaestraBAL
     ''' the boxed Integer.
     ''' </summary>
     Public Function GetOrCreateGenericPagosProveedoresClientes(ByVal Satellite As Integer, ByVal Origen As String,
-                                                   ByVal FieldsMaestra As EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                   ByVal FieldsPagosPago As EntityObjects.CLS_Pago.FieldNames,
-                                                   ByVal FieldsDocumenRel As EntityObjects.CLS_DoctoRelacionado.FieldNames)
+                                                   ByVal FieldsMaestra As Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                   ByVal FieldsPagosPago As Facturak.Entity.CLS_Pago.FieldNames,
+                                                   ByVal FieldsDocumenRel As Facturak.Entity.CLS_DoctoRelacionado.FieldNames)
         Dim oResponse As Integer = 0
         Dim oMaestraDAL As New CNCBASE.CLS_MAESTRA
 
@@ -317,8 +317,8 @@ Partial Public Class CLS_gMaestraBAL
     ''' the function returns Object.
     ''' </summary>
     Public Function GerCreateGenericComprobantes(ByVal Satellite As Integer,
-                                                   ByVal FieldsMaestra As EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                   ByVal FieldsComprobante As EntityObjects.CLS_gComprobanteInfo.FieldNames)
+                                                   ByVal FieldsMaestra As Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                   ByVal FieldsComprobante As Facturak.Entity.CLS_gComprobanteInfo.FieldNames)
         Dim oResponse As Integer = 0
         Dim oMaestraDAL As New CNCBASE.CLS_MAESTRA
 
@@ -396,15 +396,15 @@ Partial Public Class CLS_gMaestraBAL
     ''' Delegates to the data layer. Overridable, so a subclass may change how the status-change
     ''' date is written.
     ''' </summary>
-    Public Overridable Function ActualizarFechaCambioEstatus(ByVal gMaestraInfo As EntityObjects.CLS_gMaestraInfo) As Boolean
+    Public Overridable Function ActualizarFechaCambioEstatus(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo) As Boolean
         Return gMaestraDAL.ActualizarFechaCambioEstatus(gMaestraInfo)
     End Function
 
     ''' <summary>
     ''' Delegates cancellation to the data layer, passing FieldName to pick the field it uses.
     ''' </summary>
-    Public Overridable Function CancelOnSatellite(ByVal MaestraInfo As EntityObjects.CLS_gMaestraInfo, _
-                                                                  ByVal FieldName As EntityObjects.CLS_gMaestraInfo.FieldNames) As Boolean
+    Public Overridable Function CancelOnSatellite(ByVal MaestraInfo As Facturak.Entity.CLS_gMaestraInfo, _
+                                                                  ByVal FieldName As Facturak.Entity.CLS_gMaestraInfo.FieldNames) As Boolean
         Return gMaestraDAL.CancelOnSatellite(MaestraInfo, FieldName)
     End Function
 
@@ -519,9 +519,9 @@ Partial Public Class CLS_gMaestraBAL
     ''' AuditaNET. It saves only when the stored definition has ActualizarPorChk set.
     ''' </summary>
     Public Function GetOrCreateGetReporteFacturasDetallado(ByVal Satellite As Integer,
-                                                   ByVal FieldsMaestra As EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                   ByVal FieldsComprobante As EntityObjects.CLS_gComprobanteInfo.FieldNames,
-                                                   ByVal FieldsComprobanteDet As EntityObjects.CLS_gComprobanteDetalleInfo.FieldNames) As Integer
+                                                   ByVal FieldsMaestra As Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                   ByVal FieldsComprobante As Facturak.Entity.CLS_gComprobanteInfo.FieldNames,
+                                                   ByVal FieldsComprobanteDet As Facturak.Entity.CLS_gComprobanteDetalleInfo.FieldNames) As Integer
         Dim oResponse As Integer = 0
         Dim oMaestraDAL As New CNCBASE.CLS_MAESTRA
 

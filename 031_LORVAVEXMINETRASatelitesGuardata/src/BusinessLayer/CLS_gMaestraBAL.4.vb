@@ -14,8 +14,8 @@ Partial Public Class CLS_gMaestraBAL
     ''' <param name="FieldsComprobante"></param>
     ''' <returns></returns>
     Public Function GetOrCreateGetReporteFacturasResumen(ByVal Satellite As Integer,
-                                                         ByVal FieldsMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                         ByVal FieldsComprobante As Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo.FieldNames) As Integer
+                                                         ByVal FieldsMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                         ByVal FieldsComprobante As Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames) As Integer
 
 
         ' Returns the catalog Id of the report, or 0 when nothing was saved and the report carries
@@ -112,8 +112,8 @@ Partial Public Class CLS_gMaestraBAL
     ''' <param name="FieldsComprobante"></param>
     ''' <returns></returns>
     Public Function GetOrCreateGetReporteGetVentasCliente_100(ByVal Satellite As Integer,
-                                                         ByVal FieldsMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                         ByVal FieldsComprobante As Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo.FieldNames) As Integer
+                                                         ByVal FieldsMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                         ByVal FieldsComprobante As Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames) As Integer
 
 
         ' Same create-or-refresh steps as the invoice summary: look up by name, overwrite the SQL
@@ -177,8 +177,8 @@ Partial Public Class CLS_gMaestraBAL
     ''' <param name="FieldsComprobante"></param>
     ''' <returns></returns>
     Public Function GetOrCreateGetReporteGetComprasProveedor_100(ByVal Satellite As Integer,
-                                                         ByVal FieldsMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                         ByVal FieldsComprobante As Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo.FieldNames) As Integer
+                                                         ByVal FieldsMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                         ByVal FieldsComprobante As Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames) As Integer
 
 
         Dim lResult As Integer = 0
@@ -240,9 +240,9 @@ Partial Public Class CLS_gMaestraBAL
     ''' <param name="FieldsComprobante"></param>
     ''' <returns></returns>
     Public Function GetOrCreateGetReporteGetComprasProducto_100(ByVal Satellite As Integer,
-                                                         ByVal FieldsMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                         ByVal FieldsComprobante As Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo.FieldNames,
-                                                         ByVal FieldsComprobanteDet As Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteDetalleInfo.FieldNames) As Integer
+                                                         ByVal FieldsMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                         ByVal FieldsComprobante As Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames,
+                                                         ByVal FieldsComprobanteDet As Satelites.Facturak.Entity.CLS_gComprobanteDetalleInfo.FieldNames) As Integer
 
 
         ' This is the only report in this region whose script builder also receives the invoice
@@ -302,7 +302,7 @@ Partial Public Class CLS_gMaestraBAL
     ''' <param name="Satellite"></param>
     ''' <returns></returns>
     Public Function GetOrCreateGetReporteGetVentasProducto_100(ByVal Satellite As Integer,
-                                                         ByVal FieldsMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames) As Integer
+                                                         ByVal FieldsMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames) As Integer
 
 
         Dim lResult As Integer = 0
@@ -361,7 +361,7 @@ Partial Public Class CLS_gMaestraBAL
     ''' <param name="Satellite"></param>
     ''' <returns></returns>
     Public Function GetOrCreateGetReporteGetFacturasDuplicadas(ByVal Satellite As Integer,
-                                                         ByVal FieldsMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames) As Integer
+                                                         ByVal FieldsMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames) As Integer
 
 
         Dim lResult As Integer = 0
@@ -406,8 +406,8 @@ Partial Public Class CLS_gMaestraBAL
     ''' bare one, the reverse of the _GDT/_AUD pairs above.
     ''' </summary>
     Public Function GetOrCreateGetReporteVentasAnualGeneric(ByVal Satellite As Integer,
-                                                              ByVal FieldMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                              ByVal FieldComprobante As Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo.FieldNames) As Integer
+                                                              ByVal FieldMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                              ByVal FieldComprobante As Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames) As Integer
 
 
         Dim lResult As Integer = 0
@@ -494,8 +494,8 @@ Partial Public Class CLS_gMaestraBAL
     ''' attachment steps and the Compras_Totales02 template.
     ''' </summary>
     Public Function GetOrCreateGetReporteComprasAnualGeneric(ByVal Satellite As Integer,
-                                                              ByVal FieldMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames,
-                                                              ByVal FieldComprobante As Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo.FieldNames) As Integer
+                                                              ByVal FieldMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames,
+                                                              ByVal FieldComprobante As Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames) As Integer
 
 
         Dim lResult As Integer = 0
@@ -573,7 +573,7 @@ Partial Public Class CLS_gMaestraBAL
     ''' attached.
     ''' </summary>
     Public Function GetOrCreateReportVentasCliente8020Generic(ByVal Satellite As Integer,
-                                                              ByVal FieldMaestra As Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames) As Integer
+                                                              ByVal FieldMaestra As Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames) As Integer
 
 
         Dim lResult As Integer = 0

@@ -7,7 +7,6 @@ Imports LORVAVEX.MINETRA.CFDLIB
 Imports LORVAVEX.MINETRA.CoreFoundation.eBookEntryPoint
 Imports System.Xml
 Imports LORVAVEX.MINETRA.FILTER.SatForm
-Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.Interfaces
 Imports LORVAVEX.MINETRA.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.eFacturas.BL

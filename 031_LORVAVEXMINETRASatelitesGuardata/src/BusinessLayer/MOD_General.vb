@@ -7,8 +7,8 @@ Public Module MOD_General
     ''' until some code assigns them.
     ''' </summary>
     Public gGeneralConfig As CLS_GeneralConfigInfo
-    Public gGuardataConfig As Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo
-    Public gSystemConfig As New Satelites.Guardata.Core.EntityObjects.CLS_ConfiguracionInfo
+    Public gGuardataConfig As Satelites.Facturak.Entity.CLS_GeneralConfigInfo
+    Public gSystemConfig As New Satelites.Facturak.CLS_ConfiguracionInfo
     Public gSinfConnectionString As String = ""
     Public gGuardataConnectionString As String = ""
     Public Const gCatalogosSATWebFolder As String = "http://www.catalogos.example/catalogosSAT/"

@@ -8,7 +8,7 @@ Namespace DataLayer
         ''' Writes the cancellation, SAT status, hub and PDF fields onto the record chosen by
         ''' ComprobanteBookId and Id. Boolean flags are stored as 1 or 0.
         ''' </summary>
-        Public Function UpdateStatusComprobante(ByVal ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo) As Integer
+        Public Function UpdateStatusComprobante(ByVal ComprobanteInfo As Facturak.CLS_ComprobanteInfo) As Integer
 
             Try
                 Dim methodReturnValue As Integer = 0
@@ -87,7 +87,7 @@ Namespace DataLayer
         ''' Records the first SAT status seen. The entity's FechaActualizacionSAT goes into
         ''' FhaInicialXML, and EstatusSAT goes into EstatusIniSAT.
         ''' </summary>
-        Public Function UpdateStatusIni(ByVal ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo) As Integer
+        Public Function UpdateStatusIni(ByVal ComprobanteInfo As Facturak.CLS_ComprobanteInfo) As Integer
 
             Try
                 Dim methodReturnValue As Integer = 0
@@ -117,7 +117,7 @@ Namespace DataLayer
         ''' touch IsCancelled, SendToHub, PDFFile or EstatusSAT. Here the CancelledOnSAT date is
         ''' gated by its value, not by isCancelledSAT.
         ''' </summary>
-        Public Function UpdateStatusCanceladoOnSATCFDI(ByVal ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo) As Integer
+        Public Function UpdateStatusCanceladoOnSATCFDI(ByVal ComprobanteInfo As Facturak.CLS_ComprobanteInfo) As Integer
 
             ' CancelledOnSAT is written only when it is on or after this cutoff. An unset DateTime
             ' (DateTime.MinValue) is earlier, so it leaves the stored column as it was instead of
@@ -171,7 +171,7 @@ Namespace DataLayer
         ''' <summary>
         ''' Writes the payment state. PaidOn is always sent, even when IsPaid is False.
         ''' </summary>
-        Public Function UpdateStatusPagado(ByVal ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo) As Integer
+        Public Function UpdateStatusPagado(ByVal ComprobanteInfo As Facturak.CLS_ComprobanteInfo) As Integer
 
             Try
                 Dim methodReturnValue As Integer = 0
@@ -206,7 +206,7 @@ Namespace DataLayer
         ''' Builds one pipe-delimited report row with eight fields. It has a pipe before the first
         ''' field and after the last.
         ''' </summary>
-        Private Function UpdateMonthlyReportRow(ByVal ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo)
+        Private Function UpdateMonthlyReportRow(ByVal ComprobanteInfo As Facturak.CLS_ComprobanteInfo)
 
             UpdateMonthlyReportRow = Nothing
             Dim Comprobanterow As New System.Text.StringBuilder

@@ -78,7 +78,7 @@ Namespace DataLayer
                         Dim query As String = String.Format("select * from {0} where {1}", HeaderTableName, whereClause.ToString())
 
                         'Ejecutando consulta
-                        Dim resultData As Data.DataTable = ExecuteDatatable(query, Nothing, Nothing)
+                        Dim resultData As DataTable = ExecuteDatatable(query, Nothing, Nothing)
 
                         'Procesando Datos
                         Dim list As New Generic.List(Of CLS_ComprobanteInfo)
@@ -104,7 +104,7 @@ Namespace DataLayer
             Return Result
         End Function
 
-        Public Function GetComprobanteAsTable(ComprobanteInfo As CLS_ComprobanteInfo) As Data.DataTable
+        Public Function GetComprobanteAsTable(ComprobanteInfo As CLS_ComprobanteInfo) As DataTable
             Try
                 Dim query As String
                 Dim m_Mastertable As New CLS_MAESTRA()
@@ -116,7 +116,7 @@ Namespace DataLayer
                 Else
                     query = String.Format("select * from {0} where (num_doc>0)and(num_doc={1}) and isnull(SerieID,0)<>0;", HeaderTableName, ComprobanteInfo.Id)
                 End If
-                Dim resultData As Data.DataTable = ExecuteDatatable(query, Nothing, Nothing)
+                Dim resultData As DataTable = ExecuteDatatable(query, Nothing, Nothing)
                 Return resultData
             Catch ex As Exception
                 Throw ex
@@ -129,7 +129,7 @@ Namespace DataLayer
                 If FolioNumber IsNot Nothing Then
                     Dim QueryBooks As String = "select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Received%' and b.estatus = 'A' order by b.cve_bloq desc"
 
-                    Dim Books As Data.DataTable = SqlHelper.ExecuteDatatable(QueryBooks, Me.ConnectionString)
+                    Dim Books As DataTable = SqlHelper.ExecuteDatatable(QueryBooks, Me.ConnectionString)
 
                     Dim FinalQuery As New StringBuilder()
 
@@ -149,7 +149,7 @@ Namespace DataLayer
                     End If
 
                     If Not String.IsNullOrEmpty(FinalQuery.ToString().Trim()) Then
-                        Dim Results As Data.DataTable = SqlHelper.ExecuteDatatable(FinalQuery.ToString(), Me.ConnectionString, 600)
+                        Dim Results As DataTable = SqlHelper.ExecuteDatatable(FinalQuery.ToString(), Me.ConnectionString, 600)
 
                         If Results IsNot Nothing Then
                             If Results.Rows.Count > 0 Then
@@ -174,7 +174,7 @@ Namespace DataLayer
                 If ComprobanteId > 0 Then
                     Dim QueryBooks As String = "select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Received%' and b.estatus = 'A' order by b.cve_bloq desc"
 
-                    Dim Books As Data.DataTable = SqlHelper.ExecuteDatatable(QueryBooks, Me.ConnectionString)
+                    Dim Books As DataTable = SqlHelper.ExecuteDatatable(QueryBooks, Me.ConnectionString)
 
                     Dim FinalQuery As New StringBuilder()
 
@@ -194,7 +194,7 @@ Namespace DataLayer
                     End If
 
                     If Not String.IsNullOrEmpty(FinalQuery.ToString().Trim()) Then
-                        Dim Results As Data.DataTable = SqlHelper.ExecuteDatatable(FinalQuery.ToString(), Me.ConnectionString, 600)
+                        Dim Results As DataTable = SqlHelper.ExecuteDatatable(FinalQuery.ToString(), Me.ConnectionString, 600)
 
                         If Results IsNot Nothing Then
                             If Results.Rows.Count > 0 Then
@@ -214,12 +214,12 @@ Namespace DataLayer
             Return result
         End Function
 
-        Public Function GetComprobantesEmitidosTable(ClientRFC As String) As Data.DataTable
+        Public Function GetComprobantesEmitidosTable(ClientRFC As String) As DataTable
             Try
                 Dim sql As String = String.Format("select b.cve_bloq, b.des_bloq, m.tab_enc from dbCONF_BLOQ b left outer join dbMaestra m on (b.cve_bloq = m.cve_bloq) where (b.des_bloq like '{0}%') and b.estatus = 'A'", m_BookNamePrefix)
 
                 'Obteniendo renglones de comprobantes de los libros de comprobantes emitidos
-                Dim table As Data.DataTable = ExecuteDatatable(sql, Nothing, Nothing)
+                Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
                 Dim TotalTables As Integer = table.Rows.Count
@@ -243,12 +243,12 @@ Namespace DataLayer
         End Function
 
 
-        Public Function GetComprobantesEmitidosByFecha(Fecha As DateTime) As Data.DataTable
+        Public Function GetComprobantesEmitidosByFecha(Fecha As DateTime) As DataTable
             Try
                 Dim sql As String = String.Format("select b.cve_bloq, b.des_bloq, m.tab_enc from dbCONF_BLOQ b left outer join dbMaestra m on (b.cve_bloq = m.cve_bloq) where (b.des_bloq like '{0}%') and b.estatus = 'A'", m_BookNamePrefix)
 
                 'Obteniendo renglones de comprobantes de los libros de comprobantes emitidos
-                Dim table As Data.DataTable = ExecuteDatatable(sql, Nothing, Nothing)
+                Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
                 Dim TotalTables As Integer = table.Rows.Count
@@ -288,13 +288,13 @@ Namespace DataLayer
         ''' Retorna los comprobantes de venta de un cliente en particular
         ''' </summary>
         ''' <param name="ClaveCliente">Clave del Cliente</param>
-        ''' <returns>Data.DataTable</returns>
+        ''' <returns>DataTable</returns>
         ''' <remarks></remarks>
-        Public Function GetComprobantesEmitidosTable_ByClaveCliente(ClaveCliente As String) As Data.DataTable
+        Public Function GetComprobantesEmitidosTable_ByClaveCliente(ClaveCliente As String) As DataTable
             Try
                 Dim sql As String = String.Format("select b.cve_bloq, b.des_bloq, m.tab_enc from dbCONF_BLOQ b left outer join dbMaestra m on (b.cve_bloq = m.cve_bloq) where (b.des_bloq like '{0}%') and b.estatus = 'A'", m_BookNamePrefix)
                 'Obteniendo renglones de comprobantes de los libros de comprobantes emitidos
-                Dim table As Data.DataTable = ExecuteDatatable(sql, Nothing, Nothing)
+                Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
                 Dim TotalTables As Integer = table.Rows.Count
@@ -325,7 +325,7 @@ Namespace DataLayer
         ''' <param name="Mes">Mes para el cual se desea extraer los comprobantes</param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function GetComprobantesEmitidosTable_ByClaveCliente(ClaveCliente As String, Anio As Integer, Mes As Integer) As Data.DataTable
+        Public Function GetComprobantesEmitidosTable_ByClaveCliente(ClaveCliente As String, Anio As Integer, Mes As Integer) As DataTable
             Try
                 Dim BookName_Main As String = m_BookNamePrefix + Anio.ToString() + Mes.ToString().PadLeft(2, "0"c)
                 Dim m_Mastertable As New CLS_MAESTRA()
@@ -345,13 +345,13 @@ Namespace DataLayer
         ''' Retorna los comprobantes de venta de un cliente en particular
         ''' </summary>
         ''' <param name="RFCCliente">RFC del Cliente</param>
-        ''' <returns>Data.DataTable</returns>
+        ''' <returns>DataTable</returns>
         ''' <remarks></remarks>
-        Public Function GetComprobantesEmitidosTable_ByRFCCliente(RFCCliente As String) As Data.DataTable
+        Public Function GetComprobantesEmitidosTable_ByRFCCliente(RFCCliente As String) As DataTable
             Try
                 Dim sql As String = String.Format("select b.cve_bloq, b.des_bloq, m.tab_enc from dbCONF_BLOQ b left outer join dbMaestra m on (b.cve_bloq = m.cve_bloq) where (b.des_bloq like '{0}%') and b.estatus = 'A'", m_BookNamePrefix)
                 'Obteniendo renglones de comprobantes de los libros de comprobantes emitidos
-                Dim table As Data.DataTable = ExecuteDatatable(sql, Nothing, Nothing)
+                Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
                 Dim TotalTables As Integer = table.Rows.Count
@@ -374,12 +374,12 @@ Namespace DataLayer
             End Try
         End Function
 
-        Public Function GetComprobantesEmitidosTable_ByFolioNumber(FolioNumber As Integer) As Data.DataTable
+        Public Function GetComprobantesEmitidosTable_ByFolioNumber(FolioNumber As Integer) As DataTable
             Try
                 Dim sql As String = String.Format("select b.cve_bloq, b.des_bloq, m.tab_enc from dbCONF_BLOQ b left outer join dbMaestra m on (b.cve_bloq = m.cve_bloq) where (b.des_bloq like '{0}%') and b.estatus = 'A'", m_BookNamePrefix)
 
                 'Obteniendo renglones de comprobantes de los libros de comprobantes emitidos
-                Dim table As Data.DataTable = ExecuteDatatable(sql, Nothing, Nothing)
+                Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
                 Dim TotalTables As Integer = table.Rows.Count

@@ -21,14 +21,14 @@ Namespace DataLayer
 
         End Sub
 
-        Public Function Insert(ComprobanteInfo As guardaEntities.CLS_ComprobanteInfo) As Integer
+        Public Function Insert(ComprobanteInfo As Facturak.CLS_ComprobanteInfo) As Integer
             Using oTransaction As New CLS_SqlCommandWithTransaction(ConnectionString)
                 Dim id As Integer = Insert(ComprobanteInfo, oTransaction)
                 oTransaction.CommitTransaction()
                 Return id
             End Using
         End Function
-        Public Function Insert(ComprobanteInfo As guardaEntities.CLS_ComprobanteInfo, Transaction As CLS_SqlCommandWithTransaction) As Integer
+        Public Function Insert(ComprobanteInfo As Facturak.CLS_ComprobanteInfo, Transaction As CLS_SqlCommandWithTransaction) As Integer
             Try
                 Dim book_name As String
 
@@ -41,7 +41,7 @@ Namespace DataLayer
             End Try
 
         End Function
-        Public Function Insert(ComprobanteInfo As guardaEntities.CLS_ComprobanteInfo, Book_Name As String) As Integer
+        Public Function Insert(ComprobanteInfo As Facturak.CLS_ComprobanteInfo, Book_Name As String) As Integer
             Try
                 Using oTransaction As New CLS_SqlCommandWithTransaction(ConnectionString)
                     Dim id As Integer = Insert(ComprobanteInfo, Book_Name, oTransaction)
@@ -66,7 +66,7 @@ Namespace DataLayer
             Return SqlHelper.ExecuteDatatable(sql, ConnectionString)
         End Function
 
-        Public Function InsertaNota(ComprobanteInfo As guardaEntities.CLS_ComprobanteInfo, Book_Name As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer
+        Public Function InsertaNota(ComprobanteInfo As Facturak.CLS_ComprobanteInfo, Book_Name As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer
             Try
                 Dim _Bloq As New CLS_Conf_Bloq()
                 _Bloq.ConnectionString = ConnectionString

@@ -9,7 +9,6 @@ Namespace DataLayer
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    Public Shared ReadOnly Property BookName As String
 
 	''' <summary>
 	''' Loads one operation header from the header table of the series book, then loads its detail

@@ -8,7 +8,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 
 Namespace DataLayer
 Partial Public Class CLS_OperacionDAO
-    Inherits DataLayer.CLS_BaseDataObject
+    Inherits Facturak.CLS_BaseDataObject
 
 #Region "Metodo Add para PPD"
     ''' <summary>
@@ -17,7 +17,7 @@ Partial Public Class CLS_OperacionDAO
     ''' and Detalle are all read without null checks, so each of them must be set. If Detalle is
     ''' empty, only the header is sent.
     ''' </summary>
-    Public Overridable Function Insert(ByVal OperacionInfo As EntityObjects.CLS_OperacionInfo) As Integer
+    Public Overridable Function Insert(ByVal OperacionInfo As Facturak.CLS_OperacionInfo) As Integer
         Try
             Dim pYear As String = OperacionInfo.FechaFactura.Year.ToString
             ' The month is padded to two digits, so month 3 becomes "03" and month 11 stays "11".

@@ -389,7 +389,7 @@ Namespace BusinessLayer
                 'Revisamos si ya existía el book con el nombre especificado
                 If Not BOOK.ChkifBookExists(BookName) Then
                     'Creamos el book
-                    Dim TEMPLATE As New CLS_Template()
+                    Dim TEMPLATE As New CoreFoundation.eBook.BusinessLayer.CLS_Template()
                     TEMPLATE.Description = BookName
                     TEMPLATE.PnlHeight = HeaderHeight
                     TEMPLATE.TemplateType = CLS_TemplateInfo.eType.Libro
@@ -423,7 +423,7 @@ Namespace BusinessLayer
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Function CreateBook(ByVal BookName As String, ByVal Description As String, ByVal IsForModule As Boolean,
-                                   Template As CLS_Template, Interno As Boolean, ConnectionString As String) As Integer
+                                   Template As CoreFoundation.eBook.BusinessLayer.CLS_Template, Interno As Boolean, ConnectionString As String) As Integer
             Try
                 Dim BOOK As New CLS_Book()
                 BOOK.ConnectionString = ConnectionString
@@ -927,7 +927,7 @@ Namespace BusinessLayer
         ''' <param name="filterData"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function GetOrCreateFilter(filterName As String, templateName As String, filterData As List(Of CLS_TemplateFilters_Detail)) As Integer
+        Public Function GetOrCreateFilter(filterName As String, templateName As String, filterData As List(Of CoreFoundation.eBook.BusinessLayer.CLS_TemplateFilters_Detail)) As Integer
             Try
                 If String.IsNullOrEmpty(filterName) Then
                     Throw New Exception("Nombre del filtro es nulo o vacio")
@@ -939,7 +939,7 @@ Namespace BusinessLayer
                     Throw New Exception("Entidad del filtro es nulo o vacio")
                 End If
                 'Buscamos la plantilla:
-                Dim templateId As Integer = New CLS_Template(templateName).Id
+                Dim templateId As Integer = New CoreFoundation.eBook.BusinessLayer.CLS_Template(templateName).Id
                 Dim filterId As Integer = 0
                 'Validamos si ya existía el filtro con el nombre especificado
                 Dim filters As List(Of CLS_TemplateFilters) = CLS_TemplateFilters.FindBy(New CLS_TemplateFilters() With {.FilterDescription = filterName, .TemplateId = templateId})
@@ -948,14 +948,14 @@ Namespace BusinessLayer
                     ' and its detail is replaced by the list built below.
                     filterId = filters.First().FilterId 'Se asume que solo debe haber uno, pues no hay filtros sin formula, aunque el template sea diferente asi que tomamos el primero.
                 End If
-                Dim filterDetail As New List(Of CLS_TemplateFilters_Detail)()
+                Dim filterDetail As New List(Of CoreFoundation.eBook.BusinessLayer.CLS_TemplateFilters_Detail)()
                 Dim ind As Integer = 1
-                For Each filterItem As CLS_TemplateFilters_Detail In filterData
+                For Each filterItem As CoreFoundation.eBook.BusinessLayer.CLS_TemplateFilters_Detail In filterData
                     ' ind is incremented before first use, so variables are named @ftro2, @ftro3
                     ' and so on. Three items give @ftro2 to @ftro4. Anything that parses the
                     ' filter string relies on these names.
                     ind += 1
-                    filterDetail.Add(New CLS_TemplateFilters_Detail() With {
+                    filterDetail.Add(New CoreFoundation.eBook.BusinessLayer.CLS_TemplateFilters_Detail() With {
                         .VariableName = String.Format("@ftro{0}", ind),
                         .Concatena = filterItem.Concatena,
                         .FieldName = filterItem.FieldName,
