@@ -1,6 +1,6 @@
 Imports System
 Imports System.Web.Services
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_ComprobanteInfo
+Imports LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo
 Imports LORVAVEX.eFacturasCore
 
 Namespace BusinessLayer

@@ -24,7 +24,7 @@ Namespace BusinessLayer
         ''' come from the raw file at FullFileName. Both must describe the same invoice. A missing
         ''' TimbreFiscalDigital table or row throws.
         ''' </summary>
-        Public Function CreategComprobanteObject3_3(ByVal gComprobanteInfo As CLS_gComprobanteInfo, ByVal Comprobante As Comprobante, ByVal FullFileName As String) As CLS_gComprobanteInfo
+        Public Function CreategComprobanteObject3_3(ByVal gComprobanteInfo As CLS_gComprobanteInfo, ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante, ByVal FullFileName As String) As CLS_gComprobanteInfo
             Try
                 Dim ComprobanteInfo As New CLS_ComprobanteInfo
                 ' Repairs ü and Ü whose UTF-8 bytes were read as single-byte characters, so the

@@ -1031,7 +1031,7 @@ Namespace BusinessLayer.DIOT
                         BookName = MaestraDal.GetHeaderTableName("gAduana_Permisos")
                         DIOTDAL.DeleteByClave(BookName, row)
                     Case CStr(CLS_DIOT_Info.Pedimentos.DIOT_IDLIPA)
-                        BookName = MaestraDal.GetHeaderTableName("gAduana_ObservacionesPedimento")
+                        BookName = MaestraDal.GetHeaderTableName("gAduana_IdentificadoresNivelPartida")
                         DIOTDAL.DeleteByClave(BookName, row)
                     Case CStr(CLS_DIOT_Info.Pedimentos.DIOT_CAGPA)
                         BookName = MaestraDal.GetHeaderTableName("gAduana_CuentasAduanerasGarantia")
