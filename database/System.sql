@@ -179,6 +179,22 @@ CREATE TABLE [CONF_BLOQ] (
 )
 GO
 
+-- The books' catalogue under the older names that Guardata, AuditaNET and Facturak's own SQL reads
+-- and writes: dbCONF_BLOQ (a book's number, name, status 'A' for an active one, and FOL_ACT, the
+-- next document number, which that SQL advances by updating this view) and dbMAESTRA (its header
+-- and detail tables, as CLS_MAESTRA names them).
+CREATE VIEW [dbCONF_BLOQ] AS
+SELECT [Id] AS [CVE_BLOQ], [Name] AS [DES_BLOQ], CASE WHEN ISNULL([Status], 0) = 0 THEN 'A' ELSE 'I' END AS [ESTATUS],
+       [InitialFolio] AS [FOL_INI], [ActualFolio] AS [FOL_ACT], [TemplateId] AS [CVE_DOC]
+FROM [CONF_BLOQ]
+GO
+
+CREATE VIEW [dbMAESTRA] AS
+SELECT [Id] AS [CVE_BLOQ], ISNULL([HeaderTableName], 'T_' + CAST([Id] AS NVARCHAR(20))) AS [TAB_ENC],
+       ISNULL([DetailTableName], 'TD_' + CAST([Id] AS NVARCHAR(20))) AS [TAB_DET]
+FROM [CONF_BLOQ]
+GO
+
 
 -- Subset configurations by code (CoreFoundation CLS_SubSet), the configuration as XML
 CREATE TABLE SubSets (

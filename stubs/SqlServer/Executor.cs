@@ -320,6 +320,41 @@ sealed class Executor
         if (first.Is("CREATE") && (t.Any(x => x.Is("INDEX"))))
             t = t.Where(x => !x.Is("CLUSTERED") && !x.Is("NONCLUSTERED")).ToList();
         Query(t, vars, first.Text.ToUpperInvariant());
+        if (first.Is("CREATE") && second.Is("VIEW")) UpdatableView(t);
+    }
+
+    /// <summary>
+    /// A view that selects columns of one table, as SQL Server lets them be updated through it:
+    /// an UPDATE of the view writes the named columns of the table's row.
+    /// </summary>
+    void UpdatableView(List<Tok> t)
+    {
+        int a = t.FindIndex(x => x.Is("AS"));
+        if (a < 3 || a + 1 >= t.Count || !t[a + 1].Is("SELECT")) return;
+        int from = -1, depth = 0;
+        for (int k = a + 2; k < t.Count && from < 0; k++)
+        {
+            if (t[k].IsOp("(")) depth++;
+            else if (t[k].IsOp(")")) depth--;
+            else if (depth == 0 && t[k].Is("FROM")) from = k;
+        }
+        if (from < 0 || from + 1 >= t.Count || !t[from + 1].IsName) return;
+        if (from + 2 < t.Count && !t[from + 2].Is("WHERE")) return;
+        var set = new List<string>();
+        var key = new List<string>();
+        foreach (var item in SqliteRewriter.Split(t, a + 2, from))
+        {
+            if (item.Count == 0 || !item[0].IsName) continue;
+            if (!(item.Count == 1 || (item.Count == 3 && item[1].Is("AS") && item[2].IsName) || (item.Count == 2 && item[1].IsName))) continue;
+            string column = item[0].Sql(), alias = "\"" + item[^1].Text + "\"";
+            set.Add($"{column} = NEW.{alias}");
+            key.Add($"{column} IS OLD.{alias}");
+        }
+        if (set.Count == 0) return;
+        using var cmd = _s.Connection.CreateCommand();
+        cmd.CommandText = $"CREATE TRIGGER \"{t[2].Text}_update\" INSTEAD OF UPDATE ON {t[2].Sql()} FOR EACH ROW BEGIN " +
+                          $"UPDATE {t[from + 1].Sql()} SET {string.Join(", ", set)} WHERE {string.Join(" AND ", key)}; END";
+        cmd.ExecuteNonQuery();
     }
 
     // ---- SQLite ----

@@ -102,7 +102,11 @@ Namespace eBOOK.DataLayer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = Conn}
             Dim Table As String = Maestra.GetHeaderTableName(BookName)
             Dim BookId As Integer = New CLS_Conf_Bloq(Conn).GetBookId(BookName)
+            ' The next number is past the last document and not below the book's folio (the one the
+            ' satellites' own SQL takes and advances through dbCONF_BLOQ), which then moves past it.
             Dim Number As Integer = Convert.ToInt32(GetValue(Conn, String.Format("SELECT COALESCE(MAX([{1}]), 0) + 1 FROM [{0}]", Table, DocumentNumberField)))
+            Number = Math.Max(Number, Convert.ToInt32(If(GetValue(Conn, String.Format("SELECT COALESCE([ActualFolio], 0) FROM [{0}] WHERE [Id] = @p0", CLS_Conf_Bloq.TableName), BookId), 0)))
+            Execute(Conn, String.Format("UPDATE [{0}] SET [ActualFolio] = @p0 WHERE [Id] = @p1", CLS_Conf_Bloq.TableName), Number + 1, BookId)
             Dim Names As New List(Of String) From {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField}
             Dim Parameters As New List(Of Object) From {Number, Number, Number, BookId, 0}
             For Each Field As CLS_FieldValues In Values
