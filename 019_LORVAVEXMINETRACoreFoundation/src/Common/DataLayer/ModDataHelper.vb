@@ -34,6 +34,27 @@ Namespace Common.DataLayer
             End Using
         End Function
 
+        ''' <summary>
+        ''' The CREATE PROCEDURE of a body that reads the given parameters (name, kind of field as the books
+        ''' name it, and whether it is an output), each NULL when the caller does not pass it.
+        ''' </summary>
+        Friend Function ProcedureDefinition(ByVal Name As String, ByVal Parameters As IEnumerable(Of Tuple(Of String, String, Boolean)), ByVal Body As String) As String
+            Dim Declared As New List(Of String)
+            For Each P As Tuple(Of String, String, Boolean) In Parameters
+                Dim SqlType As String
+                Select Case If(P.Item2, "").Trim.ToUpperInvariant()
+                    Case "NUMERO", "NUMERIC", "NUMBER" : SqlType = "DECIMAL(18,6)"
+                    Case "FECHA", "DATE" : SqlType = "DATETIME"
+                    Case "SINO" : SqlType = "BIT"
+                    Case Else : SqlType = "NVARCHAR(MAX)"
+                End Select
+                Dim ParamName As String = If(P.Item1.StartsWith("@"), P.Item1, "@" & P.Item1)
+                If Declared.Any(Function(d) d.StartsWith(ParamName & " ", StringComparison.OrdinalIgnoreCase)) Then Continue For
+                Declared.Add(String.Format("{0} {1} = NULL{2}", ParamName, SqlType, If(P.Item3, " OUTPUT", "")))
+            Next
+            Return String.Format("CREATE PROCEDURE [{0}] {1}{2}AS{2}{3}", Name, String.Join(", ", Declared), Environment.NewLine, Body)
+        End Function
+
         ''' <summary>Runs a statement and returns the rows it affected.</summary>
         Friend Function Execute(ByVal ConnectionString As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As Integer
             Using Connection As New SqlConnection(ConnectionString)

@@ -4,7 +4,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Namespace eBOOK.DataLayer
     ''' <summary>
     ''' The reports (table CONF_REPORTES of the book database): each runs its SQL through the
-    ''' procedure usp_RPT_Id made from it.
+    ''' procedure usp_RPT_Name made from it, whose parameters are the report's questions.
     ''' </summary>
     Public Class CLS_Conf_ReportesDAL
         Public Const TableName As String = "CONF_REPORTES"
@@ -66,9 +66,13 @@ Namespace eBOOK.DataLayer
 
         ''' <summary>Creates the procedure that runs the report's query; returns its name.</summary>
         Public Function CreateStoredProcedure(ByVal ReportName As String, ByVal ReportQuery As String) As String
-            Dim Procedure As String = eBook.BusinessLayer.CLS_ReportBAL.SPBaseName & GetId(ReportName).ToString()
-            If PROCNASA.DataAccess.SqlHelper.StoreProcedureExists(Procedure) Then Execute(ConnectionString, String.Format("DROP PROCEDURE [{0}]", Procedure))
-            Execute(ConnectionString, String.Format("CREATE PROCEDURE [{0}] AS {1}", Procedure, ReportQuery))
+            Dim Procedure As String = eBook.BusinessLayer.CLS_ReportBAL.SPBaseName & ReportName
+            Dim Questions As DataTable = GetTable(ConnectionString, String.Format("SELECT [{1}], [{2}] FROM [{0}] WHERE [{3}] = @p0 ORDER BY [{4}]", CLS_ReportQuestionDAL.TableName,
+                                                  CLS_ReportQuestionInfo.FieldsNames.FilterNAme, CLS_ReportQuestionInfo.FieldsNames.FieldType, CLS_ReportQuestionInfo.FieldsNames.ReportId, CLS_ReportQuestionInfo.FieldsNames.Id), GetId(ReportName))
+            Dim Parameters = Questions.Rows.Cast(Of DataRow).Where(Function(r) Not IsDBNull(r(0)) AndAlso r(0).ToString.Trim.StartsWith("@")).
+                Select(Function(r) Tuple.Create(r(0).ToString.Trim, r(1).ToString, False))
+            Execute(ConnectionString, String.Format("IF OBJECT_ID('{0}') IS NOT NULL DROP PROCEDURE [{1}]", Procedure.Replace("'", "''"), Procedure))
+            Execute(ConnectionString, ProcedureDefinition(Procedure, Parameters, ReportQuery))
             Return Procedure
         End Function
 

@@ -55,13 +55,16 @@ Namespace eBook.DataLayer.InternalBooks
             Return HelpTable("Code", "Name", "Description")
         End Function
 
-        ''' <summary>Creates again the procedure usp_Name with the record's body.</summary>
+        ''' <summary>
+        ''' Creates again the procedure usp_Name with the record's body, its parameters those of the
+        ''' record (a "SALIDA" one an output).
+        ''' </summary>
         Public Function UpdateBaseStoredProcedure(ByVal ProcedureInfo As CLS_ProceduresDbInfo) As Boolean
             Dim Procedure As String = "usp_" & ProcedureInfo.Name
-            If PROCNASA.DataAccess.SqlHelper.StoreProcedureExists(Procedure) Then
-                Execute(ConnectionString, String.Format("DROP PROCEDURE [{0}]", Procedure))
-            End If
-            Execute(ConnectionString, ProcedureInfo.StoredProcedure)
+            Execute(ConnectionString, String.Format("IF OBJECT_ID('{0}') IS NOT NULL DROP PROCEDURE [{1}]", Procedure.Replace("'", "''"), Procedure))
+            Dim Parameters = New CLS_ProgramParametersDAL With {.ConnectionString = ConnectionString}.GetEntityObjectsList(ProcedureInfo.Id).
+                Select(Function(p) Tuple.Create(p.Name, p.FieldType, String.Equals(p.Type, "SALIDA", StringComparison.OrdinalIgnoreCase)))
+            Execute(ConnectionString, ProcedureDefinition(Procedure, Parameters, ProcedureInfo.StoredProcedure))
             Return True
         End Function
     End Class
