@@ -13,6 +13,7 @@ sealed class Variable
 }
 
 sealed class ReturnSignal : Exception { public int Value; public ReturnSignal(int v) { Value = v; } }
+sealed class FunctionResult : Exception { public object Value; }
 sealed class BreakSignal : Exception { public bool Continue; }
 
 sealed class Executor
@@ -22,6 +23,24 @@ sealed class Executor
     readonly ISink _sink;
 
     public Executor(Session s, ISink sink) { _s = s; _sink = sink; }
+
+    bool _function;
+
+    /// <summary>Runs a scalar function's body with its arguments; returns what its RETURN gives.</summary>
+    public object CallFunction(string paramText, string returns, string body, object[] args)
+    {
+        _function = true;
+        var scope = NewScope();
+        var ps = ParseParams(paramText);
+        for (int k = 0; k < ps.Count; k++)
+            scope[ps[k].Name] = new Variable { Type = ps[k].Type, Value = Coerce(ps[k].Type, k < args.Length ? SqlValues.ToSqlite(args[k]) : null) };
+        try
+        {
+            foreach (var st in TSqlParser.Parse(body)) Run(st, scope);
+        }
+        catch (FunctionResult r) { return Coerce(returns, r.Value); }
+        return null;
+    }
 
     static Dictionary<string, Variable> NewScope() => new(StringComparer.OrdinalIgnoreCase);
 
@@ -188,6 +207,8 @@ sealed class Executor
             case SelectAssignStmt a:
                 SelectAssign(a, vars);
                 break;
+            case ReturnStmt r when _function:
+                throw new FunctionResult { Value = r.Expr == null ? null : Eval(r.Expr, vars) };
             case ReturnStmt r:
                 throw new ReturnSignal(r.Expr == null ? 0 : Convert.ToInt32(Eval(r.Expr, vars) ?? 0L, CultureInfo.InvariantCulture));
             case BreakStmt br:
@@ -203,6 +224,9 @@ sealed class Executor
                 break;
             case CreateProcStmt c:
                 _s.SaveProcedure(c);
+                break;
+            case CreateFuncStmt f:
+                _s.SaveFunction(f, _sink);
                 break;
             case SqlStmt q:
                 Plain(q.Toks, vars);

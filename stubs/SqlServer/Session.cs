@@ -44,6 +44,7 @@ interface ISink
 sealed class Session : IDisposable
 {
     public const string ProcTable = "__procedures";
+    public const string FuncTable = "__functions";
     readonly Options _opt;
     SqliteConnection _conn;
     readonly HashSet<string> _attached = new(StringComparer.OrdinalIgnoreCase);
@@ -90,6 +91,8 @@ sealed class Session : IDisposable
         _conn = new SqliteConnection($"Data Source={FileOf(_opt, database)};Pooling=False;Default Timeout=30");
         _conn.Open();
         SqlValues.Register(_conn, this);
+        NonQuery($"CREATE TABLE IF NOT EXISTS main.{FuncTable} (name TEXT PRIMARY KEY COLLATE NOCASE, params TEXT, returns TEXT, body TEXT)");
+        RegisterFunctions();
         Database = Path.GetFileNameWithoutExtension(FileOf(_opt, database));
         foreach (var f in Directory.GetFiles(_opt.DataDir, "*.db"))
         {
@@ -99,8 +102,9 @@ sealed class Session : IDisposable
         NonQuery($@"CREATE TEMP VIEW sysobjects AS
   SELECT rowid AS id, name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS xtype,
          CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS type, 1 AS uid
-  FROM main.sqlite_master WHERE name NOT LIKE 'sqlite_%' AND name <> '{ProcTable}' AND type IN ('table','view','trigger')
+  FROM main.sqlite_master WHERE name NOT LIKE 'sqlite_%' AND name <> '{ProcTable}' AND name <> '{FuncTable}' AND type IN ('table','view','trigger')
   UNION ALL SELECT -rowid, name, 'P', 'P', 1 FROM main.{ProcTable}
+  UNION ALL SELECT -500000 - rowid, name, 'FN', 'FN', 1 FROM main.{FuncTable}
   UNION ALL SELECT -1000000 - rowid, name, 'U', 'U', 1 FROM temp.sqlite_master WHERE type = 'table';
 CREATE TEMP VIEW sys_objects AS
   SELECT id AS object_id, name, xtype AS type, CASE xtype WHEN 'U' THEN 'USER_TABLE' WHEN 'V' THEN 'VIEW' WHEN 'P' THEN 'SQL_STORED_PROCEDURE' ELSE '' END AS type_desc
@@ -254,6 +258,54 @@ CREATE TEMP VIEW information_schema_views AS
         cmd.Parameters.AddWithValue("@p", p.Params);
         cmd.Parameters.AddWithValue("@b", p.Body);
         cmd.ExecuteNonQuery();
+    }
+
+    // ---- scalar functions: kept by name, each registered with SQLite and run by the interpreter ----
+
+    public void SaveFunction(CreateFuncStmt f, ISink sink)
+    {
+        using (var find = _conn.CreateCommand())
+        {
+            find.CommandText = $"SELECT COUNT(*) FROM main.{FuncTable} WHERE name = @n";
+            find.Parameters.AddWithValue("@n", f.Name);
+            bool exists = System.Convert.ToInt64(find.ExecuteScalar()) > 0;
+            if (exists && !f.Alter) throw new TSqlError(2714, $"There is already an object named '{f.Name}' in the database.");
+            if (!exists && f.Alter) throw new TSqlError(208, $"Invalid object name '{f.Name}'.");
+        }
+        using var cmd = _conn.CreateCommand();
+        cmd.CommandText = $"INSERT OR REPLACE INTO main.{FuncTable} (name, params, returns, body) VALUES (@n, @p, @r, @b)";
+        cmd.Parameters.AddWithValue("@n", f.Name);
+        cmd.Parameters.AddWithValue("@p", f.Params);
+        cmd.Parameters.AddWithValue("@r", f.Returns);
+        cmd.Parameters.AddWithValue("@b", f.Body);
+        cmd.ExecuteNonQuery();
+        RegisterFunction(f.Name, f.Params, f.Returns, f.Body);
+    }
+
+    void RegisterFunctions()
+    {
+        var list = new List<(string, string, string, string)>();
+        using (var cmd = _conn.CreateCommand())
+        {
+            cmd.CommandText = $"SELECT name, params, returns, body FROM main.{FuncTable}";
+            using var r = cmd.ExecuteReader();
+            while (r.Read()) list.Add((r.GetString(0), r.GetString(1), r.GetString(2), r.GetString(3)));
+        }
+        foreach (var (n, p, ret, b) in list) RegisterFunction(n, p, ret, b);
+    }
+
+    void RegisterFunction(string name, string paramText, string returns, string body) =>
+        _conn.CreateFunction(name, (object[] args) => new Executor(this, new FunctionSink()).CallFunction(paramText, returns, body, args) ?? DBNull.Value, false);
+
+    /// <summary>A function's body returns a value and sends nothing to the client.</summary>
+    sealed class FunctionSink : ISink
+    {
+        public void Result(List<ColumnInfo> cols, List<object[]> rows) { }
+        public void Done(ushort curCmd, long count, bool hasCount) { }
+        public void Info(int number, string message) { }
+        public void DatabaseChanged(string oldDb, string newDb) { }
+        public void Transaction(byte envType) { }
+        public int ProcDepth { get; set; }
     }
 
     public void DropProcedure(string name)

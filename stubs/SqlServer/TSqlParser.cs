@@ -26,6 +26,7 @@ sealed class ExecStmt : Stmt
     public List<(string Name, List<Tok> Value, bool Output)> Args = new();
 }
 sealed class CreateProcStmt : Stmt { public string Name; public string Params, Body; public bool Alter; }
+sealed class CreateFuncStmt : Stmt { public string Name; public string Params, Returns, Body; public bool Alter; }
 
 static class TSqlParser
 {
@@ -155,6 +156,8 @@ static class TSqlParser
         if ((x.Is("CREATE") || x.Is("ALTER")) && i + 1 < t.Count && (t[i + 1].Is("PROCEDURE") || t[i + 1].Is("PROC")
             || (t[i + 1].Is("OR") && i + 3 < t.Count && (t[i + 3].Is("PROCEDURE") || t[i + 3].Is("PROC")))))
             return CreateProc(t, ref i, src);
+        if ((x.Is("CREATE") || x.Is("ALTER")) && i + 1 < t.Count && t[i + 1].Is("FUNCTION") && IsScalarFunction(t, i))
+            return CreateFunc(t, ref i, src);
         return Plain(t, ref i, x.Text.ToUpperInvariant());
     }
 
@@ -278,6 +281,37 @@ static class TSqlParser
         // the parameter text as written, up to the end of its last token
         s.Params = src.Substring(p.Count == 0 ? 0 : p[0].Pos, p.Count == 0 ? 0 : TokenEnd(src, p[^1]) - p[0].Pos);
         i++;
+        s.Body = i < t.Count ? src[t[i].Pos..] : "";
+        i = t.Count;
+        return s;
+    }
+
+    /// <summary>A scalar function: RETURNS names a type, not TABLE or @table TABLE.</summary>
+    static bool IsScalarFunction(List<Tok> t, int i)
+    {
+        int r = t.FindIndex(i, x => x.Is("RETURNS"));
+        return r > 0 && r + 1 < t.Count && !t[r + 1].Is("TABLE") && t[r + 1].K != TK.Var;
+    }
+
+    static Stmt CreateFunc(List<Tok> t, ref int i, string src)
+    {
+        var s = new CreateFuncStmt { Alter = t[i].Is("ALTER") };
+        i += 2;
+        while (i + 1 < t.Count && t[i + 1].IsOp(".")) i += 2;
+        s.Name = t[i++].Text;
+        int open = i, depth = 0;
+        do
+        {
+            if (t[i].IsOp("(")) depth++;
+            else if (t[i].IsOp(")")) depth--;
+            i++;
+        } while (i < t.Count && depth > 0);
+        s.Params = i - open > 2 ? src.Substring(t[open + 1].Pos, TokenEnd(src, t[i - 2]) - t[open + 1].Pos) : "";
+        i++;   // RETURNS
+        int rs = i;
+        while (i < t.Count && !t[i].Is("AS") && !t[i].Is("BEGIN")) i++;
+        s.Returns = string.Concat(t.GetRange(rs, i - rs).Select(k => k.Text)).ToUpperInvariant();
+        if (i < t.Count && t[i].Is("AS")) i++;
         s.Body = i < t.Count ? src[t[i].Pos..] : "";
         i = t.Count;
         return s;
