@@ -10,7 +10,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
     ''' any failure inside ends in an exception whose message starts with the "Error en la
     ''' generacion..." prefix.
     ''' </summary>
-    Public Function GetInsertDetailScriptPago(ByVal Detalle As Complementos.CLS_InterphaseDoctoRelacionado) As String
+    Public Function GetInsertDetailScriptPago(ByVal Detalle As EntityObjects.Complementos.CLS_InterphaseDoctoRelacionado) As String
 
         ' The Nothing check sits inside the Try, so its own exception also passes through the
         ' Catch below and gets the prefix added.
@@ -119,7 +119,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
     ''' item in Mercancias. Each row ends with the literal '0'. Errors are rewrapped the same way as
     ''' in GetInsertDetailScriptPago.
     ''' </summary>
-    Public Function GetInsertCCEScript(ByVal CCE As Complementos.CLS_ComercioExteriorInfo) As String
+    Public Function GetInsertCCEScript(ByVal CCE As Entity.CLS_ComercioExteriorInfo) As String
 
         Try
             If CCE IsNot Nothing Then
