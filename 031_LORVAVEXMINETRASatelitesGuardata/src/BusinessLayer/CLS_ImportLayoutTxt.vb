@@ -359,7 +359,7 @@ Namespace BusinessLayer
             'Busqueda en la configuracion de la fecha idemando deacuerdo a la config general [tipofecha]
             Dim Anio As Integer
             Dim Mes As String = ""
-            Dim Configuracion_general_BAL As New DataLayer.CLS_GeneralConfigDAL
+            Dim Configuracion_general_BAL As New Facturak.Data.CLS_GeneralConfigDAL
             ' The general configuration is read again for every row. If it is missing, Anio stays
             ' 0 and Mes stays empty.
             Dim Configuracion As CLS_GeneralConfigInfo = Configuracion_general_BAL.GetEntityObjects

@@ -31,7 +31,7 @@ Public Class CLS_ImportTHRowFromViewBAL
     ''' callers must check for both.
     ''' </summary>
     Public Function ImportRowFromView(RowFromView As DataRow, TypeView As Facturak.Entity.CLS_ImportTHFromView_Info.Vistas) As List(Of Facturak.Entity.CLS_gMaestraInfo)
-        Dim listEMaestra As New List(Of EntityObjects.CLS_gMaestraInfo)
+        Dim listEMaestra As New List(Of Facturak.Entity.CLS_gMaestraInfo)
         Dim RegistrosConformes As Boolean = True
         If RowFromView IsNot Nothing Then
             Try
@@ -42,7 +42,7 @@ Public Class CLS_ImportTHRowFromViewBAL
                 ' columns.
                 If RowFromView("VERSION") = "3.3" Or RowFromView("VERSION") = "3.2" Then
                     'Nueva lógica 
-                    Dim nMaestraInfoV As New EntityObjects.CLS_gMaestraInfo()
+                    Dim nMaestraInfoV As New Facturak.Entity.CLS_gMaestraInfo()
                     With nMaestraInfoV
                         .Version = RowFromView("VERSION")
                         If IsDBNull(RowFromView("TIPO_COMPROBANTE")) = False Then .TipoComprobante = RowFromView("TIPO_COMPROBANTE") Else .TipoComprobante = ""
@@ -76,10 +76,10 @@ Public Class CLS_ImportTHRowFromViewBAL
                         ' use PERIODICIDAD_NOMINA and XML_CADENA, while received rows use
                         ' PERIODICIDAD_PAGO and XML_VALUE.
                         Select Case TypeView
-                            Case EntityObjects.CLS_ImportTHFromView_Info.Vistas.Emitidos
+                            Case Facturak.Entity.CLS_ImportTHFromView_Info.Vistas.Emitidos
                                 If IsDBNull(RowFromView("PERIODICIDAD_NOMINA")) = False Then .PeriodicidadPago = RowFromView("PERIODICIDAD_NOMINA") Else .PeriodicidadPago = ""
                                 If IsDBNull(RowFromView("XML_CADENA")) = False Then .XML = RowFromView("XML_CADENA") Else .XML = ""
-                            Case EntityObjects.CLS_ImportTHFromView_Info.Vistas.Recibidos
+                            Case Facturak.Entity.CLS_ImportTHFromView_Info.Vistas.Recibidos
                                 If IsDBNull(RowFromView("PERIODICIDAD_PAGO")) = False Then .PeriodicidadPago = RowFromView("PERIODICIDAD_PAGO") Else .PeriodicidadPago = ""
                                 If IsDBNull(RowFromView("XML_VALUE")) = False Then .XML = RowFromView("XML_VALUE") Else .XML = ""
                             Case Else
@@ -91,7 +91,7 @@ Public Class CLS_ImportTHRowFromViewBAL
                     listEMaestra.Add(nMaestraInfoV)
                 Else
                     'Nueva lógica 
-                    Dim nMaestraInfoV As New EntityObjects.CLS_gMaestraInfo()
+                    Dim nMaestraInfoV As New Facturak.Entity.CLS_gMaestraInfo()
                     With nMaestraInfoV
                         ' Version is always assigned here, because DBNull was already replaced by
                         ' an empty string.
@@ -119,10 +119,10 @@ Public Class CLS_ImportTHRowFromViewBAL
                         If IsDBNull(RowFromView("CLAVE_NOMINA")) = False Then .ClaveNomina = RowFromView("CLAVE_NOMINA") Else .ClaveNomina = ""
                         If IsDBNull(RowFromView("TIPO_NOMINA")) = False Then .TipoNomina = RowFromView("TIPO_NOMINA") Else .TipoNomina = ""
                         Select Case TypeView
-                            Case EntityObjects.CLS_ImportTHFromView_Info.Vistas.Emitidos
+                            Case Facturak.Entity.CLS_ImportTHFromView_Info.Vistas.Emitidos
                                 If IsDBNull(RowFromView("PERIODICIDAD_NOMINA")) = False Then .PeriodicidadPago = RowFromView("PERIODICIDAD_NOMINA") Else .PeriodicidadPago = ""
                                 If IsDBNull(RowFromView("XML_CADENA")) = False Then .XML = RowFromView("XML_CADENA") Else .XML = ""
-                            Case EntityObjects.CLS_ImportTHFromView_Info.Vistas.Recibidos
+                            Case Facturak.Entity.CLS_ImportTHFromView_Info.Vistas.Recibidos
                                 If IsDBNull(RowFromView("PERIODICIDAD_PAGO")) = False Then .PeriodicidadPago = RowFromView("PERIODICIDAD_PAGO") Else .PeriodicidadPago = ""
                                 If IsDBNull(RowFromView("XML_VALUE")) = False Then .XML = RowFromView("XML_VALUE") Else .XML = ""
                             Case Else

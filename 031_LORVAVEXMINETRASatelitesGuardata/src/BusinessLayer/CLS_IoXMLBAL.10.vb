@@ -96,7 +96,7 @@ Namespace BusinessLayer
                 Dim SchemaAddendaNumOrden As DataTable = Nothing
                 Dim SchemaValesDeDespensa As DataTable = Nothing
                 Dim SchemaValesDeDespensaDet As DataTable = Nothing
-                If CONN_STRING_LICENSE = "PACC-AR00-0000-0001" Then
+                If CONFIG.CONN_STRING_LICENSE = "PACC-AR00-0000-0001" Then
                     SchemaAddendaNumOrden = bMaestra.GetTableSchemaG("AddendaNumOrden", "1")
                     SchemaValesDeDespensa = bMaestra.GetTableSchemaG("ValesDeDespensa", "1")
                     SchemaValesDeDespensaDet = bMaestra.GetTableSchemaG("ValesDeDespensa", "2")
@@ -222,7 +222,7 @@ Namespace BusinessLayer
                                 BulkImport.BooksList.Add(BulkImport.AddDTToProcessG(SchemaComercioExteriorMercancia, "gComercioExteriorMercancia"))
                                 BulkImport.BooksList.Add(BulkImport.AddDTToProcessG(SchemaMercanciaDescripcionEspecifica, "gMercanciaDescripcionEspecifica"))
 
-                                If CONN_STRING_LICENSE = "PACC-AR00-0000-0001" Then
+                                If CONFIG.CONN_STRING_LICENSE = "PACC-AR00-0000-0001" Then
                                     BulkImport.BooksList.Add(BulkImport.AddDTToProcessG(SchemaAddendaNumOrden, "AddendaNumOrden"))
                                     BulkImport.BooksList.Add(BulkImport.AddDTToProcessG(SchemaValesDeDespensa, "ValesDeDespensa"))
                                     BulkImport.BooksList.Add(BulkImport.AddDTToProcessG(SchemaValesDeDespensaDet, "ValesDeDespensaDET"))
@@ -325,8 +325,8 @@ Namespace BusinessLayer
 
                                         If IsValid(ComprobanteXmlStr) Then
 
-                                            Dim comprobante33 As New cfdv3_3.Comprobante
-                                            Dim comprobante32 As New cfdv3_2.Comprobante
+                                            Dim comprobante33 As New Facturak.EntityObjects.cfdv3_3.Comprobante
+                                            Dim comprobante32 As New Facturak.EntityObjects.cfdv3_2.Comprobante
 
                                             eMaestra.XML = ReadTextFile(ComprobanteXmlStr, Nothing)
                                             Dim ecomprobanteInfo As New CLS_gComprobanteInfo
@@ -334,13 +334,13 @@ Namespace BusinessLayer
 
                                             Dim version = drUUID("Version").ToString
                                             If version = "3.3" Then
-                                                comprobante33 = cfdv3_3.Comprobante.LoadFromFile(ComprobanteXmlStr)
+                                                comprobante33 = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(ComprobanteXmlStr)
                                                 eMaestra = CreategMaestraObject(drUUID)
                                                 ecomprobanteInfo = CreategComprobanteObject3_3(ecomprobanteInfo, comprobante33, ComprobanteXmlStr)
                                                 eMaestra.Descuento = Convert.ToDouble(GetDescuento33(comprobante33))
                                                 sUuidComprobante = eMaestra.uuid
                                             Else
-                                                comprobante32 = cfdv3_2.Comprobante.LoadFromFile(ComprobanteXmlStr)
+                                                comprobante32 = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(ComprobanteXmlStr)
                                                 eMaestra = CreategMaestraObject(drUUID)
                                                 SetImpuestoISH(eMaestra, comprobante32)
                                                 ecomprobanteInfo = CreategComprobanteObject(ecomprobanteInfo, comprobante32, ComprobanteXmlStr)
@@ -403,7 +403,7 @@ Namespace BusinessLayer
                                             'END SI FUE CORRECTO EL COMPROBANTE
                                             ''CONTENEDOR PARA VALIDAR SI VIENE UN XML COMPLEMENTO PARA RECIBOS DE NÓMINA
                                             Dim objbreciboV32 As New CLS_ReciboBAL()
-                                            Dim b32Recibo As cfdv3_2.Comprobante = New cfdv3_2.Comprobante()
+                                            Dim b32Recibo As Facturak.EntityObjects.cfdv3_2.Comprobante = New Facturak.EntityObjects.cfdv3_2.Comprobante()
                                             Dim listNomina = New List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)()
                                             Dim newEntidadNomina As CFDLib.Entities.NominaEntity = New CFDLib.Entities.NominaEntity()
                                             If eMaestra.Origen = "Recibos de Nómina" Then
@@ -411,13 +411,13 @@ Namespace BusinessLayer
                                                 If version = "3.3" Then
                                                     b32Recibo.Complemento = New cfdv3_2.ComprobanteComplemento()
                                                     b32Recibo.Complemento.Any = comprobante33.Complemento.Any
-                                                    b32Recibo.Emisor = New cfdv3_2.ComprobanteEmisor()
+                                                    b32Recibo.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor()
                                                     b32Recibo.Emisor.rfc = comprobante33.Emisor.Rfc
                                                     b32Recibo.Emisor.nombre = comprobante33.Emisor.Nombre
                                                     b32Recibo.Receptor = New cfdv3_2.ComprobanteReceptor()
                                                     b32Recibo.Receptor.rfc = comprobante33.Receptor.Rfc
                                                     b32Recibo.Receptor.nombre = comprobante33.Receptor.Nombre
-                                                    b32Recibo.Receptor.Domicilio = New cfdv3_2.t_Ubicacion()
+                                                    b32Recibo.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion()
                                                     b32Recibo.Receptor.Domicilio.calle = ""
                                                     b32Recibo.Receptor.Domicilio.noExterior = ""
                                                     b32Recibo.Receptor.Domicilio.noInterior = ""

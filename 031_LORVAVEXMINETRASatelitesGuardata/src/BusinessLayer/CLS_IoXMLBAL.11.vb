@@ -396,8 +396,8 @@ Namespace BusinessLayer
                                 ' blank.
                                 Select Case ComprobanteInfo.Version.ToString
                                     Case "3.2"
-                                        Dim objComprobante32 As New cfdv3_2.Comprobante
-                                        objComprobante32 = cfdv3_2.Comprobante.Deserialize(ComprobanteInfo.CFDXML)
+                                        Dim objComprobante32 As New Facturak.EntityObjects.cfdv3_2.Comprobante
+                                        objComprobante32 = Facturak.EntityObjects.cfdv3_2.Comprobante.Deserialize(ComprobanteInfo.CFDXML)
                                         If String.IsNullOrWhiteSpace(FormaDePago) Then
                                             FormaDePago = objComprobante32.formaDePago
                                         End If
@@ -408,8 +408,8 @@ Namespace BusinessLayer
                                             LugarExpedicion = objComprobante32.LugarExpedicion
                                         End If
                                     Case "3.3"
-                                        Dim objComprobante33 As New cfdv3_3.Comprobante
-                                        objComprobante33 = cfdv3_3.Comprobante.Deserialize(ComprobanteInfo.CFDXML)
+                                        Dim objComprobante33 As New Facturak.EntityObjects.cfdv3_3.Comprobante
+                                        objComprobante33 = Facturak.EntityObjects.cfdv3_3.Comprobante.Deserialize(ComprobanteInfo.CFDXML)
                                         If String.IsNullOrWhiteSpace(FormaDePago) Then
                                             FormaDePago = objComprobante33.FormaPago
                                         End If
@@ -499,8 +499,8 @@ Namespace BusinessLayer
                                 ' Any version other than "3.3" is read as 3.2 here. The Select
                                 ' above only fills values for "3.2" and "3.3".
                                 If ComprobanteInfo.Version = "3.3" Then
-                                    Dim comprobante33 As Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante
-                                    comprobante33 = Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(row("FullFileName"))
+                                    Dim comprobante33 As Global.LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante
+                                    comprobante33 = Global.LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(row("FullFileName"))
 
                                     If comprobante33.Impuestos.Traslados.Count > 0 Then
                                         Dim listaTraslados As List(Of CLS_gTrasladosInfo) = CLS_IoXMLBAL.ImpuestosTrasladosComprobante(row, gMaestra.ID, "3.3")
@@ -518,8 +518,8 @@ Namespace BusinessLayer
                                         Next
                                     End If
                                 Else
-                                    Dim comprobante32 As Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante
-                                    comprobante32 = Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(row("FullFileName"))
+                                    Dim comprobante32 As Global.LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante
+                                    comprobante32 = Global.LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(row("FullFileName"))
 
                                     If comprobante32.Impuestos.Traslados.Count > 0 Then
                                         Dim listaTraslados As List(Of CLS_gTrasladosInfo) = CLS_IoXMLBAL.ImpuestosTrasladosComprobante(row, gMaestra.ID, "3.2")
@@ -593,7 +593,7 @@ Namespace BusinessLayer
                     Dim XmlString As String
                     Dim ClsBalCfdi As New Guardata.Core.BusinessLayer.Complementos.CLS_RecepcionPagosBAL
                     Dim ClsBalComPago As New CLS_ComplementosPagosBAL
-                    Dim ListClsPagosDocR As New List(Of Guardata.Core.EntityObjects.Complementos.CLS_DoctoRelacionado)
+                    Dim ListClsPagosDocR As New List(Of Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado)
                     Dim ImportePagos As Double = 0
                     Dim ClsMaestraBal2 As New CLS_gMaestraBAL
 

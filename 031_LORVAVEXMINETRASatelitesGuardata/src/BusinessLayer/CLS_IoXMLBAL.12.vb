@@ -349,7 +349,7 @@ Partial Public Class CLS_IoXMLBAL
                 ' the current directory.
                 Dim xmlPath As String = $"{Path.Combine(Environment.CurrentDirectory, "Recibo")}.xml"
                 xmlDoc.Save(xmlPath)
-                Dim Comprobante As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(xmlPath)
+                Dim Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(xmlPath)
 
                 Dim ReciboBal As New CLS_ReciboBAL With {.ConnectionString = GuardataonnectionString}
                 Dim ClaveNomina As String = ""
@@ -412,7 +412,7 @@ Partial Public Class CLS_IoXMLBAL
                                 BitacoraInfo.Message = "Ya existe el comprobante"
                                 Transaction.CommitTransaction()
                                 ' DoEvents lets the form repaint between items.
-                                Application.DoEvents()
+                                System.Windows.Forms.Application.DoEvents()
                             Else
                                 UpdateComprobanteTable(ComprobanteInfo, Origen, Transaction)
                                 gMaestraInfo = FillgMaestraObject(ComprobanteInfo, Origen, ConnectionString)
@@ -444,7 +444,7 @@ Partial Public Class CLS_IoXMLBAL
                                 ' Counter counts only newly created records, not updates of
                                 ' existing ones.
                                 Counter += 1
-                                Application.DoEvents()
+                                System.Windows.Forms.Application.DoEvents()
                             End If
                         Else
                             ' A missing source comprobante is reported through ItemNotTransfer

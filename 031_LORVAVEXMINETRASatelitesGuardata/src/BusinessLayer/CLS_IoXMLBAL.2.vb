@@ -67,9 +67,9 @@ Namespace BusinessLayer
                                 Info("Folio") = ComprobanteV1.FolioInt
 
                             Else
-                                Dim Comprobante As New cfdv2_2.Comprobante
+                                Dim Comprobante As New Facturak.EntityObjects.cfdv2_2.Comprobante
                                 Try
-                                    Comprobante = Core.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = Facturak.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(FilePath)
                                 Catch ex As Exception
                                     Throw New Exception("La estructura del archivo XML no es correcta")
                                 End Try
@@ -141,13 +141,13 @@ Namespace BusinessLayer
 
                             Else
 
-                                Dim Comprobante As New cfdv3_2.Comprobante
+                                Dim Comprobante As New Facturak.EntityObjects.cfdv3_2.Comprobante
                                 Try
-                                    Comprobante = cfdv3_2.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FilePath)
                                     ' GetComercioExterior takes a 3.3 object, so the 3.2
                                     ' complement nodes are copied into an empty 3.3 one. Any
                                     ' failure in this block is reported as a bad XML structure.
-                                    Dim Comprobante_3_3 As New cfdv3_3.Comprobante
+                                    Dim Comprobante_3_3 As New Facturak.EntityObjects.cfdv3_3.Comprobante
                                     Comprobante_3_3.Complemento.Any = Comprobante.Complemento.Any
                                     Dim dal As New CLS_gMaestraDAL
                                     Me.ComplementoComercioExteriorInfoFile = dal.GetComercioExterior(Comprobante_3_3)
@@ -245,9 +245,9 @@ Namespace BusinessLayer
                                 Info("Folio") = ComprobanteV1.FolioInt
 
                             Else
-                                Dim Comprobante As New cfdv3_3.Comprobante
+                                Dim Comprobante As New Facturak.EntityObjects.cfdv3_3.Comprobante
                                 Try
-                                    Comprobante = cfdv3_3.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FilePath)
 
                                     Dim dal As New CLS_gMaestraDAL
                                     Me.ComplementoComercioExteriorInfoFile = dal.GetComercioExterior(Comprobante)
@@ -289,7 +289,7 @@ Namespace BusinessLayer
 
                                             'Se debe sumar de la lista de .Traslados
                                             'los Traslados que son Impuesto = '002'
-                                            For Each Traslado As cfdv3_3.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                                            For Each Traslado As Facturak.EntityObjects.cfdv3_3.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
                                                 Select Case Traslado.Impuesto
                                                     Case "002"
                                                         Info("Iva") = Info("Iva") + Traslado.Importe
@@ -309,7 +309,7 @@ Namespace BusinessLayer
                                 ' again from it. Iva and Retencion are not written here, so the
                                 ' values computed above stand.
                                 Try
-                                    Comprobante = cfdv3_3.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FilePath)
                                 Catch ex As Exception
                                     Throw New Exception("La estructura del archivo XML no es correcta")
                                 End Try
@@ -439,7 +439,7 @@ Namespace BusinessLayer
         ''' </summary>
         Public Function IsValid(ByVal FullFileName As String) As Boolean
             Try
-                Dim comproInfo As New Core.EntityObjects.CLS_ComprobanteInfo
+                Dim comproInfo As New Facturak.CLS_ComprobanteInfo
                 comproInfo.CFDXML = Me.ReadTextFile(FullFileName, Nothing).Replace("Ã¼", "ü").Replace("Ãœ", "Ü")
                 If String.IsNullOrEmpty(comproInfo.CFDXML) = False Then
                     Me.RemoveAddendaNode(comproInfo)
@@ -483,16 +483,16 @@ Namespace BusinessLayer
         ''' Loads the file again, but the payroll check still reads ActualDataSet.
         ''' </summary>
         Public Function GetComprobanteOrigen(ByVal fullFileName As String) As String
-            Dim cfd As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(fullFileName)
+            Dim cfd As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(fullFileName)
             Return GetComprobanteOrigen(cfd)
         End Function
         Public Function GetComprobanteOrigen2_2(ByVal fullFileName As String) As String
-            Dim cfd As cfdv2_2.Comprobante = cfdv2_2.Comprobante.LoadFromFile(fullFileName)
+            Dim cfd As Facturak.EntityObjects.cfdv2_2.Comprobante = Facturak.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(fullFileName)
             Return GetComprobanteOrigen2_2(cfd)
         End Function
 
         Public Function GetComprobanteOrigen3_3(ByVal fullFileName As String) As String
-            Dim cfd As cfdv3_3.Comprobante = cfdv3_3.Comprobante.LoadFromFile(fullFileName)
+            Dim cfd As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(fullFileName)
             Return GetComprobanteOrigen3_3(cfd)
         End Function
         ''' <summary>

@@ -186,8 +186,8 @@ Namespace BusinessLayer
             Try
                 Dim gTrasladosInfo As New CLS_gTrasladosInfo
                 Dim gTrasladosList As New List(Of CLS_gTrasladosInfo)
-                Dim xComprobante As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante
-                xComprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FullFileName)
+                Dim xComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante
+                xComprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FullFileName)
 
                 For i = 0 To xComprobante.Impuestos.Traslados.Count - 1
                     gTrasladosInfo = New CLS_gTrasladosInfo
@@ -231,8 +231,8 @@ Namespace BusinessLayer
             Try
                 Dim gTrasladosInfo As New CLS_gTrasladosInfo
                 Dim gTrasladosList As New List(Of CLS_gTrasladosInfo)
-                Dim xComprobante As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv2_2.Comprobante
-                xComprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(FullFileName)
+                Dim xComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv2_2.Comprobante
+                xComprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(FullFileName)
 
                 For i = 0 To xComprobante.Impuestos.Traslados.Count - 1
                     gTrasladosInfo = New CLS_gTrasladosInfo
@@ -271,8 +271,8 @@ Namespace BusinessLayer
             Try
                 Dim gTrasladosInfo As New CLS_gTrasladosInfo
                 Dim gTrasladosList As New List(Of CLS_gTrasladosInfo)
-                Dim xComprobante As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante
-                xComprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FullFileName)
+                Dim xComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante
+                xComprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FullFileName)
 
                 For i = 0 To xComprobante.Impuestos.Traslados.Count - 1
                     gTrasladosInfo = New CLS_gTrasladosInfo

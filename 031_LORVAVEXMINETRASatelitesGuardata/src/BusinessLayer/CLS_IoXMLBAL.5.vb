@@ -21,7 +21,7 @@ Partial Public Class CLS_IoXMLBAL
         Try
             Dim gRetencionesInfo As CLS_gRetencionesInfo = New CLS_gRetencionesInfo
             Dim lgRetencionesInfo As List(Of CLS_gRetencionesInfo) = New List(Of CLS_gRetencionesInfo)
-            Dim comprobante As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(FullFileName)
+            Dim comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FullFileName)
             For i As Int32 = 0 To comprobante.Impuestos.Retenciones.Count - 1 Step 1
                 gRetencionesInfo = New CLS_gRetencionesInfo
                 With gRetencionesInfo
@@ -61,7 +61,7 @@ Partial Public Class CLS_IoXMLBAL
         Try
             Dim gRetencionesInfo As CLS_gRetencionesInfo = New CLS_gRetencionesInfo
             Dim lgRetencionesInfo As List(Of CLS_gRetencionesInfo) = New List(Of CLS_gRetencionesInfo)
-            Dim comprobante As cfdv2_2.Comprobante = cfdv2_2.Comprobante.LoadFromFile(FullFileName)
+            Dim comprobante As Facturak.EntityObjects.cfdv2_2.Comprobante = Facturak.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(FullFileName)
             For i As Int32 = 0 To comprobante.Impuestos.Retenciones.Count - 1 Step 1
                 gRetencionesInfo = New CLS_gRetencionesInfo
                 With gRetencionesInfo
@@ -100,7 +100,7 @@ Partial Public Class CLS_IoXMLBAL
         Try
             Dim gRetencionesInfo As CLS_gRetencionesInfo = New CLS_gRetencionesInfo
             Dim lgRetencionesInfo As List(Of CLS_gRetencionesInfo) = New List(Of CLS_gRetencionesInfo)
-            Dim comprobante As cfdv3_3.Comprobante = cfdv3_3.Comprobante.LoadFromFile(FullFileName)
+            Dim comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FullFileName)
             For i As Int32 = 0 To comprobante.Impuestos.Retenciones.Count - 1 Step 1
                 gRetencionesInfo = New CLS_gRetencionesInfo
                 With gRetencionesInfo
@@ -160,7 +160,7 @@ Partial Public Class CLS_IoXMLBAL
             ' Loaded from the file on disk, not from the edited CFDXML, so the removals above do
             ' not apply here. Being typed As Object, its members are bound at run time, and a
             ' misspelled member fails only when reached.
-            Dim comprobante As Object = cfdv3_3.Comprobante.LoadFromFile(FullFileName)
+            Dim comprobante As Object = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FullFileName)
             Dim conceptos As New List(Of CLS_gComprobanteDetalleInfo)
             ' Ensures Serie is never Nothing when copied below.
             If comprobante.Serie Is Nothing Then
@@ -190,7 +190,7 @@ Partial Public Class CLS_IoXMLBAL
                 If comprobante.Impuestos.Traslados.Count > 0 Then
                     ' Only IVA transfers ("002") are added. Because of +=, a reused record adds to
                     ' its earlier Iva, e.g. 16 plus 32 gives 48.
-                    For Each item As cfdv3_3.ComprobanteImpuestosTraslado In comprobante.Impuestos.Traslados
+                    For Each item As Facturak.EntityObjects.cfdv3_3.ComprobanteImpuestosTraslado In comprobante.Impuestos.Traslados
 
                         Select Case item.Impuesto
 

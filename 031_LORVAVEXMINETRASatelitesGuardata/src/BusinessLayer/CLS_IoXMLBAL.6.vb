@@ -242,11 +242,11 @@ Namespace BusinessLayer
                 ds.ReadXml(sr)
 
                 ''Se crea el objeto de comprobante del nuevo framework
-                Dim objComprobante As cfdv3_2.Comprobante
+                Dim objComprobante As Facturak.EntityObjects.cfdv3_2.Comprobante
 
                 ' The header object is loaded again from the file on disk, not from the repaired
                 ' and stripped text held in CFDXML.
-                objComprobante = cfdv3_2.Comprobante.LoadFromFile(FullFileName)
+                objComprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FullFileName)
                 Dim ListaConceptos As List(Of CLS_gComprobanteDetalleInfo) = New List(Of CLS_gComprobanteDetalleInfo)()
                 ' Keeps .Serie from ending up Nothing when the XML has no serie attribute.
                 If (objComprobante.serie Is Nothing) Then objComprobante.serie = String.Empty

@@ -43,7 +43,7 @@ Partial Public Class CLS_IoXMLBAL
             ' Concepto elements, Tables("Concepto") is Nothing and the line-item loop throws.
             dsComprobante.ReadXml(strReader)
             '----------------------------------------------------
-            Dim Comprobante As cfdv2_2.Comprobante = cfdv2_2.Comprobante.LoadFromFile(FullFileName)
+            Dim Comprobante As Facturak.EntityObjects.cfdv2_2.Comprobante = Facturak.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(FullFileName)
 
             ' One detail entry per Concepto row, in document order. A column missing from the
             ' table leaves that field at its default.

@@ -92,7 +92,7 @@ Partial Public Class CLS_IoXMLBAL
     Public Overridable Function GetUUID(ByVal FilePath As String) As String
         Dim UUID As String = String.Empty
         Try
-            Dim Comprobante As New EntityObjects.CLS_ComprobanteInfo()
+            Dim Comprobante As New Facturak.CLS_ComprobanteInfo()
             ' Restores ü and Ü that appear as two-character sequences in the file text.
             Comprobante.CFDXML = ReadTextFile(FilePath, Nothing).Replace("Ã¼", "ü").Replace("Ãœ", "Ü")
             RemoveAddendaNode(Comprobante)

@@ -112,7 +112,7 @@ Namespace BusinessLayer
                 If (DicFiles IsNot Nothing AndAlso DicFiles.Count > 0) Then
 
                     Dim generalConfigBalObj As New CLS_GeneralConfigBAL()
-                    Dim generalConfigInfo As EntityObjects.CLS_GeneralConfigInfo = generalConfigBalObj.GetGeneralConfig()
+                    Dim generalConfigInfo As Facturak.Entity.CLS_GeneralConfigInfo = generalConfigBalObj.GetGeneralConfig()
                     ' IIf evaluates both branches, so generalConfigInfo must exist even when
                     ' MoveXML is False. The result is converted back from Object to String.
                     Dim pathErrorFile As String = IIf(MoveXML, generalConfigInfo.ImportErrorPath, String.Empty)
@@ -304,7 +304,7 @@ Namespace BusinessLayer
 
                                         ' Read once per file and passed to every BuildDataBooksG
                                         ' call for it.
-                                        Dim complementos As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo) = ComplementoComercioExteriorInfoFile
+                                        Dim complementos As List(Of Facturak.Entity.CLS_ComercioExteriorInfo) = ComplementoComercioExteriorInfoFile
 
                                         noFile = drRow("File")
                                         Dim rowExist() As DataRow
@@ -334,8 +334,8 @@ Namespace BusinessLayer
                                         ' Finally block below reports "Importado ok".
                                         If IsValid(noFile) Then
 
-                                            Dim cfdi3_3xml As New EntityObjects.cfdv3_3.Comprobante()
-                                            Dim cfdi3_2xml As New EntityObjects.cfdv3_2.Comprobante()
+                                            Dim cfdi3_3xml As New Facturak.EntityObjects.cfdv3_3.Comprobante()
+                                            Dim cfdi3_2xml As New Facturak.EntityObjects.cfdv3_2.Comprobante()
                                             gMaestraInfoObj.XML = ReadTextFile(noFile, Nothing)
                                             Dim gComprobanteInfoObj As New CLS_gComprobanteInfo()
                                             ' A blank comprobante is built first, then filled by
@@ -346,13 +346,13 @@ Namespace BusinessLayer
                                             ' model.
                                             Dim VERSION As String = dr("Version")
                                             If VERSION = "3.3" Then
-                                                cfdi3_3xml = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(noFile)
+                                                cfdi3_3xml = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(noFile)
                                                 gMaestraInfoObj = CreategMaestraObject(dr)
                                                 gComprobanteInfoObj = Me.CreategComprobanteObject3_3(gComprobanteInfoObj, cfdi3_3xml, noFile)
                                                 gMaestraInfoObj.Descuento = Convert.ToDouble(GetDescuento33(cfdi3_3xml))
                                                 uuidResult = gMaestraInfoObj.uuid
                                             Else
-                                                cfdi3_2xml = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(noFile)
+                                                cfdi3_2xml = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(noFile)
                                                 gMaestraInfoObj = CreategMaestraObject(dr)
                                                 Me.SetImpuestoISH(gMaestraInfoObj, cfdi3_2xml)
 
@@ -372,7 +372,7 @@ Namespace BusinessLayer
                                             Dim retencionesList As List(Of CLS_gRetencionesInfo) = If(VERSION = "3.2", gMaestraDalObj.GetImpuestosRetenidos32G(cfdi3_2xml), gMaestraDalObj.GetImpuestosRetenidos33G(cfdi3_3xml))
                                             ' Payments are only read for 3.3 documents. The 3.2
                                             ' branch passes Nothing.
-                                            Dim pagosList As List(Of EntityObjects.Complementos.CLS_Pago) = If(VERSION = "3.3", gMaestraDalObj.GetPagosG(noFile), Nothing)
+                                            Dim pagosList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago) = If(VERSION = "3.3", gMaestraDalObj.GetPagosG(noFile), Nothing)
 
                                             If VERSION = "3.2" Then
                                                 Dim msgError2 As String = gm.BuildDataBooksG(gMaestraInfoObj, gComprobanteInfoObj, trasladosList, retencionesList, pagosList, complementos, "", Nothing, Nothing)
@@ -395,7 +395,7 @@ Namespace BusinessLayer
                                                     ' suffix.
                                                     Dim uuidP As String = gMaestraInfoObj.uuid
                                                     For idxPago As Integer = 0 To pagosList.Count - 1 Step 1
-                                                        Dim pagosListSend As New List(Of EntityObjects.Complementos.CLS_Pago)
+                                                        Dim pagosListSend As New List(Of Facturak.EntityObjects.Complementos.CLS_Pago)
                                                         pagosListSend.Add(pagosList(idxPago))
                                                         If idxPago > 0 Then
                                                             gMaestraInfoObj.uuid = $"{uuidP}-{idxPago.ToString()}"
@@ -410,7 +410,7 @@ Namespace BusinessLayer
                                             End If
 
                                             Dim reciboBalObj As New CLS_ReciboBAL()
-                                            Dim cfdiComprobante As New EntityObjects.cfdv3_2.Comprobante()
+                                            Dim cfdiComprobante As New Facturak.EntityObjects.cfdv3_2.Comprobante()
                                             Dim nominaList As New List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)
                                             Dim nominaEntityObj As CFDLib.Entities.NominaEntity = New CFDLib.Entities.NominaEntity
 
@@ -425,13 +425,13 @@ Namespace BusinessLayer
 
                                                     cfdiComprobante.Complemento = New EntityObjects.cfdv3_2.ComprobanteComplemento()
                                                     cfdiComprobante.Complemento.Any = cfdi3_3xml.Complemento.Any
-                                                    cfdiComprobante.Emisor = New EntityObjects.cfdv3_2.ComprobanteEmisor()
+                                                    cfdiComprobante.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor()
                                                     cfdiComprobante.Emisor.rfc = cfdi3_3xml.Emisor.Rfc
                                                     cfdiComprobante.Emisor.nombre = cfdi3_3xml.Emisor.Nombre
                                                     cfdiComprobante.Receptor = New EntityObjects.cfdv3_2.ComprobanteReceptor()
                                                     cfdiComprobante.Receptor.rfc = cfdi3_3xml.Receptor.Rfc
                                                     cfdiComprobante.Receptor.nombre = cfdi3_3xml.Receptor.Nombre
-                                                    cfdiComprobante.Receptor.Domicilio = New EntityObjects.cfdv3_2.t_Ubicacion()
+                                                    cfdiComprobante.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion()
                                                     cfdiComprobante.Receptor.Domicilio.calle = ""
                                                     cfdiComprobante.Receptor.Domicilio.noExterior = ""
                                                     cfdiComprobante.Receptor.Domicilio.noInterior = ""

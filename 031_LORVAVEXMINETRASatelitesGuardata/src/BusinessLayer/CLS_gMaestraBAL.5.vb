@@ -1,5 +1,6 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports CLS_FileAttach = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks

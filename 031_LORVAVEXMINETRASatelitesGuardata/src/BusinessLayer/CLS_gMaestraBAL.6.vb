@@ -360,16 +360,16 @@ Partial Public Class CLS_gMaestraBAL
 
 		Dim oBookBal As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book
 
-		Dim oBookInfoComprobante As CoreFoundation.eBook.EntityObjects.CLS_BookInfo = oBookBal.GetBook(New CLS_ComplementosPagosDAL().BookName3)
+		Dim oBookInfoComprobante As CoreFoundation.eBook.EntityObjects.CLS_BookInfo = oBookBal.GetBook(New DataLayer.CLS_ComplementosPagosDAL().BookName3)
 
 		' Only the related-document book is checked here. The message asks the user to check
 		' whether AuditaNet is installed in the project.
 		If Equals(oBookInfoComprobante, Nothing) Then
-			Throw New Exception(String.Format("No fue posible encontrar el book [{0}]. Verifique si tiene instalado AuditaNet en este proyecto.", New CLS_ComplementosPagosDAL().BookName3))
+			Throw New Exception(String.Format("No fue posible encontrar el book [{0}]. Verifique si tiene instalado AuditaNet en este proyecto.", New DataLayer.CLS_ComplementosPagosDAL().BookName3))
 		End If
 
 		Dim TableDoctoRel As String = oBookInfoComprobante.HeaderTableName
-		Dim TablePago As String = oBookBal.GetBook(New CLS_ComplementosPagosDAL().BookName2).HeaderTableName
+		Dim TablePago As String = oBookBal.GetBook(New DataLayer.CLS_ComplementosPagosDAL().BookName2).HeaderTableName
 		Dim tableMaestra As String = oBookBal.GetBook(New Facturak.Data.CLS_gMaestraDAL().BookName).HeaderTableName
 
 		Dim ReportScript As String = My.Resources.Resources.Guardata_ComprobanteConPagoLineal

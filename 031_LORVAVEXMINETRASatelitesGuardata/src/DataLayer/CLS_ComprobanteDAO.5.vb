@@ -186,7 +186,7 @@ Namespace DataLayer
                 If Not IsDBNull(Row("EstatusCancelacion")) Then
                     ' The stored integer is cast straight to the enum. Values with no named member
                     ' are kept as they are rather than rejected.
-                    Item.EstatusCancelacion = CType(Row("EstatusCancelacion"), Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_ComprobanteInfo.eEstatusCancelacion)
+                    Item.EstatusCancelacion = CType(Row("EstatusCancelacion"), Global.LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion)
                 End If
                 If Not IsDBNull(Row("PSECFDICAN")) Then
                     Item.PSECFDICAN = CType(Row("PSECFDICAN"), Integer)

@@ -84,7 +84,7 @@ Namespace DataLayer
                         Dim list As New Generic.List(Of CLS_ComprobanteInfo)
                         If resultData IsNot Nothing Then
                             If resultData.Rows.Count > 0 Then
-                                For Each row As Data.DataRow In resultData.Rows
+                                For Each row As DataRow In resultData.Rows
                                     list.Add(GetComprobante(row))
                                 Next
                             End If
@@ -135,7 +135,7 @@ Namespace DataLayer
 
                     If Books IsNot Nothing Then
                         If Books.Rows.Count > 0 Then
-                            For Each row As Data.DataRow In Books.Rows
+                            For Each row As DataRow In Books.Rows
                                 Dim header_table As String = row.Item("tab_enc").ToString()
 
                                 If Not String.IsNullOrEmpty(header_table) Then
@@ -180,7 +180,7 @@ Namespace DataLayer
 
                     If Books IsNot Nothing Then
                         If Books.Rows.Count > 0 Then
-                            For Each row As Data.DataRow In Books.Rows
+                            For Each row As DataRow In Books.Rows
                                 Dim header_table As String = row.Item("tab_enc").ToString()
 
                                 If Not String.IsNullOrEmpty(header_table) Then
@@ -225,7 +225,7 @@ Namespace DataLayer
                 Dim TotalTables As Integer = table.Rows.Count
                 Dim UnionMarkIndex As Integer = 1
 
-                For Each row As Data.DataRow In table.Rows
+                For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
 
@@ -267,7 +267,7 @@ Namespace DataLayer
                 Dim FechaInicio_str As String = String.Concat(FechaInicial.Year.ToString(), "-", FechaInicial.Month.ToString(), "-", FechaInicial.Day.ToString(), " ", FechaInicial.Hour.ToString(), ":", FechaInicial.Minute.ToString(), ":", FechaInicial.Second.ToString(), ".", FechaInicial.Millisecond.ToString())
                 Dim FechaFinal_str As String = String.Concat(FechaFinal.Year.ToString(), "-", FechaFinal.Month.ToString(), "-", FechaFinal.Day.ToString(), " ", FechaFinal.Hour.ToString(), ":", FechaFinal.Minute.ToString(), ":", FechaFinal.Second.ToString(), ".", FechaFinal.Millisecond.ToString())
 
-                For Each row As Data.DataRow In table.Rows
+                For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
 
@@ -300,7 +300,7 @@ Namespace DataLayer
                 Dim TotalTables As Integer = table.Rows.Count
                 Dim UnionMarkIndex As Integer = 1
 
-                For Each row As Data.DataRow In table.Rows
+                For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
                     selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (ClaveCliente='{1}')", TableName, Funciones.sqlEscape(ClaveCliente))
@@ -357,7 +357,7 @@ Namespace DataLayer
                 Dim TotalTables As Integer = table.Rows.Count
                 Dim UnionMarkIndex As Integer = 1
 
-                For Each row As Data.DataRow In table.Rows
+                For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
                     selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (RECEPTORRFC='{1}')", TableName, Funciones.sqlEscape(RFCCliente))
@@ -385,7 +385,7 @@ Namespace DataLayer
                 Dim TotalTables As Integer = table.Rows.Count
                 Dim UnionMarkIndex As Integer = 1
 
-                For Each row As Data.DataRow In table.Rows
+                For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
 

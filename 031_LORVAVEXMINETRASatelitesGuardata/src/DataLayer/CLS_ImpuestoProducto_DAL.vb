@@ -134,7 +134,7 @@ Public Class CLS_ImpuestoProducto_DAL
                         Xml = Xmll.ToString().Trim()
                     End If
                     If Not String.IsNullOrEmpty(Xml) Then
-                        Dim c1 As cfdv3_3.Comprobante = cfdv3_3.Comprobante.Deserialize(Xml)
+                        Dim c1 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.Deserialize(Xml)
                         If c1 IsNot Nothing Then
                             If c1.Conceptos IsNot Nothing Then
                                 If c1.Conceptos.Count > 0 Then

@@ -6,6 +6,7 @@ Imports LORVAVEX.EVRERA.DataAccess.SqlHelper
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
+Imports CLS_Book = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book
 Imports LORVAVEX.MINETRA.CoreFoundation.eFacturas.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 Imports NE = LORVAVEX.MINETRA.Satelites.Guardata.Core.Extensions

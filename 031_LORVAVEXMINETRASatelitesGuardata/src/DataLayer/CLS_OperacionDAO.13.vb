@@ -20,7 +20,7 @@ Namespace DataLayer
     Public Function GetLastOperacion(ByVal serie As String) As Integer
       Dim query As String
       Dim serieBAL As New CLS_SerieBAL
-      Dim seriesInfo As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_SerieInfo = serieBAL.GetSeriesBySerie(serie)
+      Dim seriesInfo As LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo = serieBAL.GetSeriesBySerie(serie)
 
       Try
 
@@ -68,10 +68,10 @@ Namespace DataLayer
       With ComprobanteInfo
         ' UpdatePrepagoTEMP writes to these four columns, and AlterObservacionesPagos widens them
         ' to varchar(MAX) on payment books.
-        lsFieldValues.Add(New CLS_FieldValues("Observaciones22", .CertificadoSAT, TYPE_STRING))
-        lsFieldValues.Add(New CLS_FieldValues("Observaciones23", .DigitalSeal, TYPE_STRING))
-        lsFieldValues.Add(New CLS_FieldValues("Observaciones24", .CertificateSerialNumber, TYPE_STRING))
-        lsFieldValues.Add(New CLS_FieldValues("Observaciones25", .OriginalString, TYPE_STRING))
+        lsFieldValues.Add(New CLS_FieldValues("Observaciones22", .CertificadoSAT, FieldType.TYPE_STRING))
+        lsFieldValues.Add(New CLS_FieldValues("Observaciones23", .DigitalSeal, FieldType.TYPE_STRING))
+        lsFieldValues.Add(New CLS_FieldValues("Observaciones24", .CertificateSerialNumber, FieldType.TYPE_STRING))
+        lsFieldValues.Add(New CLS_FieldValues("Observaciones25", .OriginalString, FieldType.TYPE_STRING))
       End With
 
       result = UpdateinBook(SerieInfo.BookId, lsFieldValues, Nothing, ComprobanteInfo.Id, ConnectionString)
@@ -167,7 +167,7 @@ Namespace DataLayer
       Try
         Dim busc As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
         Dim serieBAL As New CLS_SerieBAL
-        Dim seriesInfo As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_SerieInfo = serieBAL.GetSeriesBySerie(SerieName)
+        Dim seriesInfo As LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo = serieBAL.GetSeriesBySerie(SerieName)
         Dim tabla As String = busc.GetHeaderTableName(seriesInfo.BookId)
 
         ' The row is matched by NUM_DOC against the operation Id. If no row matches, 0 is

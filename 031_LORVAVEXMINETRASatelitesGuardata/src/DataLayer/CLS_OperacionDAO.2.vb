@@ -192,7 +192,7 @@ Partial Public Class CLS_OperacionDAO
             ' Each entry of fldValList becomes one detail row. The rows keep the order in which
             ' Detalle enumerates its items.
             Dim wDetalles As List(Of CLS_FieldValues)
-            For Each wDetInfo As EntityObjects.CLS_OperacionDetalleInfo In OperacionInfo.Detalle
+            For Each wDetInfo As Facturak.CLS_OperacionDetalleInfo In OperacionInfo.Detalle
 
                 ' A new list is created for every item because fldValList keeps a reference to
                 ' each list. Reusing one list would leave every row holding the last item's

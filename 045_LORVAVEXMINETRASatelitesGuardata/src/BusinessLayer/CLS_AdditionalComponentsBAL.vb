@@ -45,7 +45,7 @@ Namespace BusinessLayer
                 Dim oMaestraBAL As New CLS_gMaestraBAL
                 ' Each master record may point to a stored XML. Its Origen decides which
                 ' catalogues are filled from that file.
-                Dim maestras As List(Of EntityObjects.CLS_gMaestraInfo) = oMaestraBAL.GetEntityObjects()
+                Dim maestras As List(Of Facturak.Entity.CLS_gMaestraInfo) = oMaestraBAL.GetEntityObjects()
                 If Not maestras Is Nothing AndAlso maestras.Count > 0 Then
                     For Each oEntity In maestras
                         ' Records without an XML reference are skipped without error.
@@ -94,7 +94,7 @@ Namespace BusinessLayer
         ''' <param name="AutoImport"></param>
         ''' <remarks></remarks>
         Public Sub FillAdditionalBooks(ByVal Origen As String, ByVal xmlPath As String, Optional ByVal AutoImport As List(Of Boolean) = Nothing)
-            Dim objGeneralConfigInfo As New EntityObjects.CLS_GeneralConfigInfo
+            Dim objGeneralConfigInfo As New Facturak.Entity.CLS_GeneralConfigInfo
             Dim objGeneralConfigBAL As New CLS_GeneralConfigBAL
             objGeneralConfigBAL.ConnectionString = Me.ConnectionString
             objGeneralConfigInfo = objGeneralConfigBAL.GetGeneralConfig()
@@ -359,7 +359,7 @@ Namespace BusinessLayer
             ''' when the text carries neither version marker, or when the path is empty.
             ''' </summary>
             Function GetClientFromXML(ByVal XmlPath As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -373,7 +373,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oClientBAL As New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Client
                             oClientBAL.ConnectionString = Me.ConnectionString
@@ -429,7 +429,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oClientBAL As New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Client
                             oClientBAL.ConnectionString = Me.ConnectionString
@@ -482,7 +482,7 @@ Namespace BusinessLayer
             Function GetClientFromXML(ByVal XmlPath As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
                 ' Same result as the overload above, but the existing-client lookup receives the
                 ' caller's Transaction. In the 3.3 branch, Referencia is set to an empty string.
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -491,7 +491,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oClientBAL As New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Client
 
@@ -539,7 +539,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oClientBAL As New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Client
 
@@ -764,7 +764,7 @@ Namespace BusinessLayer
             ''' empty.
             ''' </summary>
             Function GetSupplierFromXML(ByVal XmlPath As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -773,7 +773,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oSupplierBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL
                             oSupplierBAL.ConnectionString = Me.ConnectionString
@@ -825,7 +825,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oSupplierBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL
                             oSupplierBAL.ConnectionString = Me.ConnectionString
@@ -878,7 +878,7 @@ Namespace BusinessLayer
             ''' caller's Transaction.
             ''' </summary>
             Function GetSupplierFromXML(ByVal XmlPath As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -887,7 +887,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oSupplierBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL
                             Dim oSupplierFilter As New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_SupplierInfo
@@ -934,7 +934,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oSupplierBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL
                             Dim oSupplierFilter As New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_SupplierInfo
@@ -1152,7 +1152,7 @@ Namespace BusinessLayer
             ''' the path is empty.
             ''' </summary>
             Function GetTrabajadorFromXML(ByVal XmlPath As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -1161,7 +1161,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oTrabajadorBAL As New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Trabajador
                             oTrabajadorBAL.ConnectionString = Me.ConnectionString
@@ -1211,7 +1211,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oTrabajadorBAL As New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Trabajador
                             oTrabajadorBAL.ConnectionString = Me.ConnectionString
@@ -1268,7 +1268,7 @@ Namespace BusinessLayer
             ''' Nothing.
             ''' </summary>
             Function GetEmployeeFromXML(ByVal XmlPath As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -1291,7 +1291,7 @@ Namespace BusinessLayer
                     ' Complemento below throws; the catch rethrows that with its message only.
                     If InStr(1, oComprobanteInfo.CFDXML, "version=""3.2") Or InStr(1, oComprobanteInfo.CFDXML, "Version=""3.2") Then
 
-                        oXMLObj = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                        oXMLObj = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                         ' Each value is taken only when non-empty. An empty attribute leaves the
                         ' variable as String.Empty, so the matching column is never written below.
@@ -1319,7 +1319,7 @@ Namespace BusinessLayer
 
                     If InStr(1, oComprobanteInfo.CFDXML, "version=""3.3") Or InStr(1, oComprobanteInfo.CFDXML, "Version=""3.3") Then
 
-                        oXMLObj = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                        oXMLObj = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                         If Not String.IsNullOrEmpty(oXMLObj.Receptor.Rfc) Then
                             RFC = oXMLObj.Receptor.Rfc
@@ -1660,7 +1660,7 @@ Namespace BusinessLayer
             ''' Nothing. Returns Nothing when neither version marker is found or the path is empty.
             ''' </summary>
             Function GetProductFromXML(ByVal XmlPath As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -1669,7 +1669,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProduct", "1 > 2", Nothing, Me.ConnectionString)
 
@@ -1742,7 +1742,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProduct", "1 > 2", Nothing, Me.ConnectionString)
 
@@ -1810,7 +1810,7 @@ Namespace BusinessLayer
             ''' files.
             ''' </summary>
             Function GetProductFromXML(ByVal XmlPath As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -1819,7 +1819,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProduct", "1 > 2")
 
@@ -1869,7 +1869,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProduct", "1 > 2")
 
@@ -2100,7 +2100,7 @@ Namespace BusinessLayer
             ''' is empty.
             ''' </summary>
             Function GetProductSupplierFromXML(ByVal XmlPath As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -2109,7 +2109,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductSupplierTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProductSupplier", "1 > 2", Nothing, Me.ConnectionString)
 
@@ -2171,7 +2171,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductSupplierTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProductSupplier", "1 > 2", Nothing, Me.ConnectionString)
 
@@ -2225,7 +2225,7 @@ Namespace BusinessLayer
             ''' Transaction.
             ''' </summary>
             Function GetProductSupplierFromXML(ByVal XmlPath As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -2234,7 +2234,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductSupplierTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProductSupplier", "1 > 2", Transaction)
 
@@ -2283,7 +2283,7 @@ Namespace BusinessLayer
 
                         If Not String.IsNullOrEmpty(XmlPath) Then
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNewProductSupplierTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eProductSupplier", "1 > 2", Transaction)
 
@@ -2526,7 +2526,7 @@ Namespace BusinessLayer
             ''' Returns Nothing for an unknown version.
             ''' </summary>
             Function GetProductTrabajadorFromXML(ByVal XmlPath As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                Dim oComprobanteInfo As EntityObjects.CLS_ComprobanteInfo = New EntityObjects.CLS_ComprobanteInfo
+                Dim oComprobanteInfo As Facturak.CLS_ComprobanteInfo = New Facturak.CLS_ComprobanteInfo
                 Dim oIoXML As New CLS_IoXMLBAL
                 oComprobanteInfo.CFDXML = oIoXML.ReadTextFile(XmlPath, Nothing)
 
@@ -2537,7 +2537,7 @@ Namespace BusinessLayer
 
                             Dim oRecibo As New CLS_ReciboBAL With {.ConnectionString = Me.ConnectionString}
 
-                            Dim oComprobante32 As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante32 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNomina As CFDLib.Entities.NominaEntity = oRecibo.GetNominaObject(XmlPath)
 
@@ -2694,7 +2694,7 @@ Namespace BusinessLayer
 
                             Dim oRecibo As New CLS_ReciboBAL With {.ConnectionString = Me.ConnectionString}
 
-                            Dim oComprobante33 As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
+                            Dim oComprobante33 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(XmlPath)
 
                             Dim oNomina As CFDLib.Entities.NominaEntity = oRecibo.GetNominaObject(XmlPath)
 

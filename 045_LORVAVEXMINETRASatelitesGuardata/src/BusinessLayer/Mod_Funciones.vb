@@ -5,6 +5,7 @@ Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
+Imports CLS_Book = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook
 Imports LORVAVEX.MINETRA.CoreFoundation.CHK_NET
@@ -33,7 +34,7 @@ Namespace BusinessLayer
                     ' before it is placed in the literal. If several rows match, the first one
                     ' wins, and "" means no active book was found.
                     Dim strQuery As String = String.Format("select tab_enc from dbMAESTRA m inner join dbCONF_BLOQ b on m.CVE_BLOQ=b.CVE_BLOQ where (b.estatus='A')and(b.des_bloq='{0}')", Replace(BookName, "'", "''"))
-                    Dim dbSchema As DataLayer.CLS_BaseDataObject = New DataLayer.CLS_BaseDataObject
+                    Dim dbSchema As CLS_BaseDataObject = New CLS_BaseDataObject
                     dtHeaderTable = CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteDatatable(strQuery, conString)
                     If Not dtHeaderTable Is Nothing AndAlso dtHeaderTable.Rows.Count > 0 Then
                         Return dtHeaderTable.Rows(0)("tab_enc").ToString.Trim
@@ -105,7 +106,7 @@ Namespace BusinessLayer
                     Dim strDetailTableName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetDetailTableName(BookName)
                     If Not strDetailTableName Is Nothing AndAlso strDetailTableName.Trim <> "" Then
                         Query = String.Format("select * from {0} where (1>2)", strDetailTableName)
-                        Dim dbSchema As DataLayer.CLS_BaseDataObject = New DataLayer.CLS_BaseDataObject
+                        Dim dbSchema As CLS_BaseDataObject = New CLS_BaseDataObject
                         dtColumns = dbSchema.ExecuteDatatable(Query, Nothing, Nothing)
                     End If
                 End If
@@ -159,7 +160,7 @@ Namespace BusinessLayer
             Dim intReturn As Integer = 0
             Try
                 Select Case FieldType
-                    Case EntityObjects.FieldType.Texto
+                    Case Facturak.FieldType.Texto
                         Dim oTextField As New CLS_DOC_GRL01()
                         oTextField.Nombre = FieldName
                         oTextField.Cve_Doc = TemplateId
@@ -183,7 +184,7 @@ Namespace BusinessLayer
                             oInsertField.Tipo_Sec = "E"
                             intReturn = oInsertField.Insert()
                         End If
-                    Case EntityObjects.FieldType.Fecha
+                    Case Facturak.FieldType.Fecha
 
                         Dim oDateField As New CLS_DOC_GRL01()
                         oDateField.Nombre = FieldName
@@ -206,7 +207,7 @@ Namespace BusinessLayer
                             oInsertField.Tipo_Sec = "E"
                             intReturn = oInsertField.Insert()
                         End If
-                    Case EntityObjects.FieldType.SINO
+                    Case Facturak.FieldType.SINO
                         Dim oBoolField As New CLS_DOC_GRL01()
                         oBoolField.Nombre = FieldName
                         oBoolField.Cve_Doc = TemplateId
@@ -226,7 +227,7 @@ Namespace BusinessLayer
                             oInsertField.Tipo_Sec = "E"
                             intReturn = oInsertField.Insert()
                         End If
-                    Case EntityObjects.FieldType.Numero
+                    Case Facturak.FieldType.Numero
                         Dim oNumberField As New CLS_Doc_Num03()
                         oNumberField.Nombre = FieldName
                         oNumberField.Cve_Doc = TemplateId
@@ -296,7 +297,7 @@ Namespace BusinessLayer
                 ' This overload has no case for SINO: a yes/no field is never created and the
                 ' function returns 0. Errors are rethrown here, not turned into -1.
                 Select Case FieldType
-                    Case EntityObjects.FieldType.Texto
+                    Case Facturak.FieldType.Texto
                         Dim oTextField As New CLS_DOC_GRL01()
                         oTextField.Nombre = FieldName
                         oTextField.Cve_Doc = TemplateId
@@ -322,7 +323,7 @@ Namespace BusinessLayer
                             oInsertField.C_Dato = HelpId
                             intReturn = oInsertField.Insert()
                         End If
-                    Case EntityObjects.FieldType.Fecha
+                    Case Facturak.FieldType.Fecha
 
                         Dim oDateField As New CLS_DOC_GRL01()
                         oDateField.Nombre = FieldName
@@ -345,7 +346,7 @@ Namespace BusinessLayer
                             oInsertField.O_Dato = IIf(Mandatory, "1", "0")
                             intReturn = oInsertField.Insert()
                         End If
-                    Case EntityObjects.FieldType.Numero
+                    Case Facturak.FieldType.Numero
                         Dim oNumberField As New CLS_Doc_Num03()
                         oNumberField.Nombre = FieldName
                         oNumberField.Cve_Doc = TemplateId

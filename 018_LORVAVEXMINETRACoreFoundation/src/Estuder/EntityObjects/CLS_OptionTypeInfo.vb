@@ -30,6 +30,8 @@ Public Class CLS_OptionTypeInfo
         EElement
         ''' <summary>A process of the programs.</summary>
         Process
+        ''' <summary>A dashboard.</summary>
+        Dash
     End Enum
 
 

@@ -73,6 +73,8 @@ Namespace eBook.EntityObjects
             Inactive
             ''' <summary>A closed book, as the satellites create theirs: an inactive one.</summary>
             Closed = Inactive
+            ''' <summary>Guardata's name of an inactive book.</summary>
+            Inactivo = Inactive
         End Enum
 
         Public Property Id As Integer

@@ -38,6 +38,16 @@ Public Class CLS_ReportInfo
         ReportesInternos
         ''' <summary>A report of the records an SQL statement selects.</summary>
         Records
+        ''' <summary>A report laid out by a Crystal Reports file kept with it.</summary>
+        Crystal = 4
+        ''' <summary>Guardata's names: a report without a kind of its own is a user's; the SQL, script,
+        ''' stored-procedure, CTE and horizontal (pivoted) reports all show the records their SQL selects.</summary>
+        none = ReportesDeUsuario
+        SQL = Records
+        _Script = Records
+        Store_Procedure = Records
+        CTE = Records
+        Horizontal = Records
     End Enum
 
     Public Property Id As Integer

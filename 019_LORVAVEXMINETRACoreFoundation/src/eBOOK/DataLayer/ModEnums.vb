@@ -10,6 +10,9 @@ Namespace eBOOK.DataLayer
     Public Enum FieldType
         ''' <summary>Kind 0: texts: the value is written as it comes; the names after it are the same kind under the names the callers use.</summary>
         Text = 0
+        StringValue = Text
+        DB = Text
+        TYPE_STRING = Text
         Blob = Text
         CODE = Text
         Combo = Text
@@ -77,6 +80,8 @@ Namespace eBOOK.DataLayer
         varchar = Text
         ''' <summary>Kind 1: numbers; the names after it are the same kind under the names the callers use.</summary>
         Number = 1
+        Converted = Number
+        TYPE_NUMERIC = Number
         LORVAVEX_Integer = Number
         BIGINT = Number
         NumericoFijo = Number
@@ -130,6 +135,7 @@ Namespace eBOOK.DataLayer
         TypeValue = Number
         ''' <summary>Kind 2: dates and times; the names after it are the same kind under the names the callers use.</summary>
         [Date] = 2
+        Dte = [Date]
         LORVAVEX_DateTime = [Date]
         kType_Date = [Date]
         _DATE = [Date]

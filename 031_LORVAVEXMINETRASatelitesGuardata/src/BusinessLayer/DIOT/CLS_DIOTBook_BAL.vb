@@ -2,7 +2,8 @@ Imports System.Reflection
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+Imports Functions = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions
+Imports CLS_Template = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.DIOT
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.DIOT
 

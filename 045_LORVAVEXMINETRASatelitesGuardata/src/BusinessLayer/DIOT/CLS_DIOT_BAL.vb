@@ -3,6 +3,7 @@ Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.DIOT
 Imports LORVAVEX.EVRERA.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
+Imports CLS_HELP = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_HELP
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.EVRERA.BackgroundTask
 Imports LORVAVEX.EVRERA.DataAccess

@@ -34,6 +34,8 @@ Public Class CLS_DashboardInfo
         DashboardsDeUsuario = 0
         DashboardsDeLosModulos = 1
         DashboardsInternos = 2
+        ''' <summary>Guardata's name of the data dashboards a module creates: a module's.</summary>
+        Datos = DashboardsDeLosModulos
     End Enum
 
 End Class

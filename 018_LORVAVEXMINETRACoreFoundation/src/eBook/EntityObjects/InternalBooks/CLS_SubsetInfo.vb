@@ -12,6 +12,8 @@ Namespace eBook.EntityObjects.InternalBooks
             FomratoCrystalReports = 0
             Reporte = 1
             Bitacora = 2
+            ''' <summary>A subset over a book's template view (its header fields as columns).</summary>
+            BookTemplateView = 3
         End Enum
 
         ''' <summary>Whether a file is generated from the subset.</summary>
