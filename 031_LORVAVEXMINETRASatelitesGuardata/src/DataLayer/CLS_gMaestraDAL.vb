@@ -11,7 +11,7 @@ Namespace DataLayer
     ''' The master book's data layer (gMaestra) under its Guardata.Core name: eFacturasCore's
     ''' CLS_gMaestraDAL, with the members that only 032's C# pieces of this class hold, written in VB.
     ''' </summary>
-    Public Class CLS_gMaestraDAL
+    Partial Public Class CLS_gMaestraDAL
         Inherits Facturak.Data.CLS_gMaestraDAL
 
         Public Const m_BookNameOperacion As String = "gMaestraOperacion"
