@@ -10,6 +10,7 @@ Imports System.Security.Cryptography
 Imports LORVAVEX.EVRERA.Funciones
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
+Imports CLS_Pago = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Pago
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.HelperModules
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
@@ -26,7 +27,7 @@ Imports LORVAVEX.ExtendedFunctions
 Imports DevExpress.Spreadsheet.Import.Xls
 Imports LORVAVEX.EVRERA.Funciones.UniversalInvariant
 Imports System.Security.Cryptography.Pkcs
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Multiempresa
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entities.Guardata.Multiempresa
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Multiempresa
 Imports LORVAVEX.MINETRA.CoreFoundation
 Imports LORVAVEX.EVRERA.BackgroundTask

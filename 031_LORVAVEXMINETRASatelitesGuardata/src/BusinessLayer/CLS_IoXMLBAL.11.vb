@@ -610,7 +610,7 @@ Namespace BusinessLayer
                             UpdateComprobanteTable(ComprobanteInfo, Origen, sqlTrans)
                             Dim gMaestra_ As CLS_gMaestraInfo = FillgMaestraObject(ComprobanteInfo, Origen, GuardataonnectionString)
 
-                            gMaestra_.ID = ClsMaestraBal2.Save(gMaestra_,, sqlTrans)
+                            gMaestra_.ID = ClsMaestraBal2.Save(gMaestra_, "", sqlTrans)
                             bitacoraInfo = FillBitacoraObject(gMaestra_)
 
                             Dim xmlFrom40 As New XmlDocument

@@ -95,7 +95,7 @@ Namespace BusinessLayer
                 ' The run dates are set only when the log object is created here. A log passed in
                 ' keeps its own dates.
                 If BitacoraInfo Is Nothing Then
-                    BitacoraInfo = New EntityObjects.Multiempresa.CLS_BitacoraMultiempresa_Info
+                    BitacoraInfo = New Facturak.Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info
                     BitacoraInfo.FechaEjecucion = Date.Now
                     BitacoraInfo.FechaInicio = Date.Now
                     BitacoraInfo.FechaFin = Date.Now
@@ -106,7 +106,7 @@ Namespace BusinessLayer
                 BitacoraInfo.NumBuscados += DicFiles.Count
 
                 If BitacoraDetails Is Nothing Then
-                    BitacoraDetails = New List(Of EntityObjects.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo)
+                    BitacoraDetails = New List(Of Facturak.Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo)
                 End If
 
                 If (DicFiles IsNot Nothing AndAlso DicFiles.Count > 0) Then
@@ -243,7 +243,7 @@ Namespace BusinessLayer
                                 For Each drRow As DataRow In dtStatus.Rows
 
                                     Dim msgError As String = String.Empty
-                                    Dim iImport As New EntityObjects.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo
+                                    Dim iImport As New Facturak.Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo
                                     Try
 
 

@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.Extensions
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.ImportadoresXML
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.Utilities
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Multiempresa
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entities.Guardata.Multiempresa
 
 Namespace BusinessLayer
     ''' <summary>

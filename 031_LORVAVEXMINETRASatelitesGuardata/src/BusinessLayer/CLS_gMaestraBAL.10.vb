@@ -12,7 +12,7 @@ Namespace BusinessLayer
         ''' report's questions.
         ''' </summary>
         Private Function GetResumenAnualScript() As String
-            Return My.Resources.scr_ResumenAnualPagosGuardata
+            Return My.Resources.scr_ResumenAnualPagosG
         End Function
 
     End Class

@@ -98,7 +98,7 @@ Namespace BusinessLayer
                 Dim tbpagosdoctorelacionado = bal.GetHeaderTableName("ComplementosPagosDoctoRelacionadoSAT")
                 Dim tbnotascred = bal.GetHeaderTableName("gComprobanteSATENC")
                 If Not VerifyIfFuncionExist("SP_ComprobantesConPagosSAT") Then
-                    Dim sp As String = My.Resources.SP_ComprobantesConPagosSAT
+                    Dim sp As String = My.Resources.ResourceManager.GetString("SP_ComprobantesConPagosSAT", My.Resources.Culture)
                     sp = sp.Replace("COMPLEMENTOSPAGOSPAGOSAT", tbpagos)
                     sp = sp.Replace("COMLEMENTOSPAGOSDOCTORELACIONADOSSAT", tbpagosdoctorelacionado)
                     sp = sp.Replace("gComprobanteSATENC", tbnotascred)

@@ -165,7 +165,7 @@ Partial Public Class CLS_ComprobanteDAO
             If ComprobanteInfo.InvoiceDate.Year < 2010 Then
                 Book_Name = m_BookNamePrefix
             End If
-            Return Update(ComprobanteInfo, Book_Name)
+            Return Update(ComprobanteInfo, Book_Name, Nothing)
 
         Catch ex As Exception
             Throw ex

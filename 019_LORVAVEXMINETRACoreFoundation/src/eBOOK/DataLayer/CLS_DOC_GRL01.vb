@@ -58,6 +58,11 @@ Namespace eBOOK.DataLayer
             Return FirstOrNothing(Of CLS_DOC_GRL01)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Id_Dato01] = @p0", TableName), FieldId))
         End Function
 
+        ''' <summary>Stores the field in this object's database (ConnectionString).</summary>
+        Public Function Insert() As Integer
+            Return Insert(ConnectionString)
+        End Function
+
         Public Function Insert(ByVal ConnString As String) As Integer
             Id_Dato01 = InsertEntity(ConnString, TableName, Me, "Id_Dato01")
             Return Id_Dato01

@@ -53,6 +53,11 @@ Namespace eBOOK.DataLayer
             Return FirstOrNothing(Of CLS_Doc_Num03)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Id_Num] = @p0", TableName), FieldId))
         End Function
 
+        ''' <summary>Stores the field in this object's database (ConnectionString).</summary>
+        Public Function Insert() As Integer
+            Return Insert(ConnectionString)
+        End Function
+
         Public Function Insert(ByVal ConnString As String) As Integer
             Id_Num = InsertEntity(ConnString, TableName, Me, "Id_Num")
             Return Id_Num
