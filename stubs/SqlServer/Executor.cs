@@ -57,20 +57,27 @@ sealed class Executor
         return null;
     }
 
-    /// <summary>sp_executesql: the statement with its declared parameters bound.</summary>
+    /// <summary>
+    /// sp_executesql: the statement with its declared parameters bound, by name or (as T-SQL's
+    /// EXEC sp_executesql @sql, N'@a INT', @x sends them) by position; output ones are handed back.
+    /// </summary>
     public void ExecuteSql(string stmt, string decl, List<RpcParam> args)
     {
         var scope = NewScope();
         var ps = decl == null ? new() : ParseParams(decl);
-        foreach (var p in ps)
+        var positional = args.Where(x => x.Name == null).ToList();
+        var bound = new List<(RpcParam Arg, Param Par)>();
+        for (int k = 0; k < ps.Count; k++)
         {
-            var a = args.FirstOrDefault(x => Same(x.Name, p.Name));
+            var p = ps[k];
+            var a = args.FirstOrDefault(x => Same(x.Name, p.Name)) ?? (k < positional.Count ? positional[k] : null);
             if (a == null && p.Default == null) throw new TSqlError(8178, $"The parameterized query expects the parameter '{p.Name}', which was not supplied.");
             scope[p.Name] = new Variable { Type = p.Type, Value = a != null ? Coerce(p.Type, SqlValues.ToSqlite(a.Value)) : Eval(p.Default, NewScope()) };
+            if (a != null) bound.Add((a, p));
         }
         RunBatch(stmt, scope);
-        foreach (var a in args.Where(x => x.Output && x.Name != null && scope.ContainsKey(x.Name)))
-            a.Value = scope[a.Name].Value;
+        foreach (var (a, p) in bound.Where(x => x.Arg.Output))
+            a.Value = scope[p.Name].Value;
     }
 
     /// <summary>Runs a stored procedure by name; output arguments get the parameters' final values.</summary>
