@@ -410,12 +410,12 @@ Namespace BusinessLayer
                                             If eMaestra.Origen = "Recibos de Nómina" Then
                                                 Dim VersionNomina As String = ""
                                                 If version = "3.3" Then
-                                                    b32Recibo.Complemento = New cfdv3_2.ComprobanteComplemento()
+                                                    b32Recibo.Complemento = New Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento()
                                                     b32Recibo.Complemento.Any = comprobante33.Complemento.Any
                                                     b32Recibo.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor()
                                                     b32Recibo.Emisor.rfc = comprobante33.Emisor.Rfc
                                                     b32Recibo.Emisor.nombre = comprobante33.Emisor.Nombre
-                                                    b32Recibo.Receptor = New cfdv3_2.ComprobanteReceptor()
+                                                    b32Recibo.Receptor = New Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor()
                                                     b32Recibo.Receptor.rfc = comprobante33.Receptor.Rfc
                                                     b32Recibo.Receptor.nombre = comprobante33.Receptor.Nombre
                                                     b32Recibo.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion()
@@ -438,9 +438,9 @@ Namespace BusinessLayer
                                                     b32Recibo.formaDePago = comprobante33.FormaPago
                                                     b32Recibo.subTotal = comprobante33.SubTotal
                                                     b32Recibo.total = comprobante33.Total
-                                                    b32Recibo.Conceptos = New List(Of cfdv3_2.ComprobanteConcepto)
+                                                    b32Recibo.Conceptos = New List(Of Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto)
                                                     For Each OConcepto In comprobante33.Conceptos
-                                                        Dim tConcepto As New cfdv3_2.ComprobanteConcepto
+                                                        Dim tConcepto As New Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto
                                                         tConcepto.cantidad = OConcepto.Cantidad
                                                         tConcepto.descripcion = OConcepto.Descripcion
                                                         tConcepto.importe = OConcepto.Importe

@@ -423,12 +423,12 @@ Namespace BusinessLayer
                                                 ' address is empty text.
                                                 If VERSION = "3.3" Then
 
-                                                    cfdiComprobante.Complemento = New EntityObjects.cfdv3_2.ComprobanteComplemento()
+                                                    cfdiComprobante.Complemento = New Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento()
                                                     cfdiComprobante.Complemento.Any = cfdi3_3xml.Complemento.Any
                                                     cfdiComprobante.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor()
                                                     cfdiComprobante.Emisor.rfc = cfdi3_3xml.Emisor.Rfc
                                                     cfdiComprobante.Emisor.nombre = cfdi3_3xml.Emisor.Nombre
-                                                    cfdiComprobante.Receptor = New EntityObjects.cfdv3_2.ComprobanteReceptor()
+                                                    cfdiComprobante.Receptor = New Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor()
                                                     cfdiComprobante.Receptor.rfc = cfdi3_3xml.Receptor.Rfc
                                                     cfdiComprobante.Receptor.nombre = cfdi3_3xml.Receptor.Nombre
                                                     cfdiComprobante.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion()
@@ -451,9 +451,9 @@ Namespace BusinessLayer
                                                     cfdiComprobante.formaDePago = cfdi3_3xml.FormaPago
                                                     cfdiComprobante.subTotal = cfdi3_3xml.SubTotal
                                                     cfdiComprobante.total = cfdi3_3xml.Total
-                                                    cfdiComprobante.Conceptos = New List(Of EntityObjects.cfdv3_2.ComprobanteConcepto)
+                                                    cfdiComprobante.Conceptos = New List(Of Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto)
                                                     For Each c In cfdi3_3xml.Conceptos
-                                                        Dim nc As New EntityObjects.cfdv3_2.ComprobanteConcepto()
+                                                        Dim nc As New Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto()
                                                         nc.cantidad = c.Cantidad
                                                         nc.descripcion = c.Descripcion
                                                         nc.importe = c.Importe

@@ -138,7 +138,7 @@ Public Class CLS_ImpuestoProducto_DAL
                         If c1 IsNot Nothing Then
                             If c1.Conceptos IsNot Nothing Then
                                 If c1.Conceptos.Count > 0 Then
-                                    For Each concepto As cfdv3_3.ComprobanteConcepto In c1.Conceptos
+                                    For Each concepto As Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto In c1.Conceptos
                                         ' The anonymous type's IdDet is mutable, and the Find
                                         ' lambdas below read it.
                                         Dim det As New With {.IdDet = 0}
