@@ -98,7 +98,7 @@ Namespace Business
 				book.Name = "Book_" + m_BookName
 				book.HeaderTableName = "Book_" + m_BookName
 
-				Dim template As New CLS_Template
+				Dim template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
 				template.Description = "Book_" + m_BookName
 				template.Fields = GetTemplateFieldCollection()
 				template.Version = "Template_" + m_BookName
@@ -168,6 +168,6 @@ Namespace Business
 
 
 	    ''' <summary>The kinds of document of the SAT catalogue rows.</summary>
-	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = Comprobante : End Class
+	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = "Comprobante" : End Class
 	End Class
 End Namespace
