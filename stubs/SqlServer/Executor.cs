@@ -14,6 +14,7 @@ sealed class Variable
 }
 
 sealed class ReturnSignal : Exception { public int Value; public ReturnSignal(int v) { Value = v; } }
+sealed class FunctionResult : Exception { public object Value; }
 sealed class BreakSignal : Exception { public bool Continue; }
 
 sealed class Executor
@@ -23,6 +24,24 @@ sealed class Executor
     readonly ISink _sink;
 
     public Executor(Session s, ISink sink) { _s = s; _sink = sink; }
+
+    bool _function;
+
+    /// <summary>Runs a scalar function's body with its arguments; returns what its RETURN gives.</summary>
+    public object CallFunction(string paramText, string returns, string body, object[] args)
+    {
+        _function = true;
+        var scope = NewScope();
+        var ps = ParseParams(paramText);
+        for (int k = 0; k < ps.Count; k++)
+            scope[ps[k].Name] = new Variable { Type = ps[k].Type, Value = Coerce(ps[k].Type, k < args.Length ? SqlValues.ToSqlite(args[k]) : null) };
+        try
+        {
+            foreach (var st in TSqlParser.Parse(body)) Run(st, scope);
+        }
+        catch (FunctionResult r) { return Coerce(returns, r.Value); }
+        return null;
+    }
 
     static Dictionary<string, Variable> NewScope() => new(StringComparer.OrdinalIgnoreCase);
 
@@ -39,20 +58,27 @@ sealed class Executor
         return null;
     }
 
-    /// <summary>sp_executesql: the statement with its declared parameters bound.</summary>
+    /// <summary>
+    /// sp_executesql: the statement with its declared parameters bound, by name or (as T-SQL's
+    /// EXEC sp_executesql @sql, N'@a INT', @x sends them) by position; output ones are handed back.
+    /// </summary>
     public void ExecuteSql(string stmt, string decl, List<RpcParam> args)
     {
         var scope = NewScope();
         var ps = decl == null ? new() : ParseParams(decl);
-        foreach (var p in ps)
+        var positional = args.Where(x => x.Name == null).ToList();
+        var bound = new List<(RpcParam Arg, Param Par)>();
+        for (int k = 0; k < ps.Count; k++)
         {
-            var a = args.FirstOrDefault(x => Same(x.Name, p.Name));
+            var p = ps[k];
+            var a = args.FirstOrDefault(x => Same(x.Name, p.Name)) ?? (k < positional.Count ? positional[k] : null);
             if (a == null && p.Default == null) throw new TSqlError(8178, $"The parameterized query expects the parameter '{p.Name}', which was not supplied.");
             scope[p.Name] = new Variable { Type = p.Type, Value = a != null ? Coerce(p.Type, SqlValues.ToSqlite(a.Value)) : Eval(p.Default, NewScope()) };
+            if (a != null) bound.Add((a, p));
         }
         RunBatch(stmt, scope);
-        foreach (var a in args.Where(x => x.Output && x.Name != null && scope.ContainsKey(x.Name)))
-            a.Value = scope[a.Name].Value;
+        foreach (var (a, p) in bound.Where(x => x.Arg.Output))
+            a.Value = scope[p.Name].Value;
     }
 
     /// <summary>Runs a stored procedure by name; output arguments get the parameters' final values.</summary>
@@ -189,6 +215,8 @@ sealed class Executor
             case SelectAssignStmt a:
                 SelectAssign(a, vars);
                 break;
+            case ReturnStmt r when _function:
+                throw new FunctionResult { Value = r.Expr == null ? null : Eval(r.Expr, vars) };
             case ReturnStmt r:
                 throw new ReturnSignal(r.Expr == null ? 0 : Convert.ToInt32(Eval(r.Expr, vars) ?? 0L, CultureInfo.InvariantCulture));
             case BreakStmt br:
@@ -204,6 +232,9 @@ sealed class Executor
                 break;
             case CreateProcStmt c:
                 _s.SaveProcedure(c);
+                break;
+            case CreateFuncStmt f:
+                _s.SaveFunction(f, _sink);
                 break;
             case SqlStmt q:
                 Plain(q.Toks, vars);
@@ -331,6 +362,41 @@ sealed class Executor
         if (first.Is("CREATE") && (t.Any(x => x.Is("INDEX"))))
             t = t.Where(x => !x.Is("CLUSTERED") && !x.Is("NONCLUSTERED")).ToList();
         Query(t, vars, first.Text.ToUpperInvariant());
+        if (first.Is("CREATE") && second.Is("VIEW")) UpdatableView(t);
+    }
+
+    /// <summary>
+    /// A view that selects columns of one table, as SQL Server lets them be updated through it:
+    /// an UPDATE of the view writes the named columns of the table's row.
+    /// </summary>
+    void UpdatableView(List<Tok> t)
+    {
+        int a = t.FindIndex(x => x.Is("AS"));
+        if (a < 3 || a + 1 >= t.Count || !t[a + 1].Is("SELECT")) return;
+        int from = -1, depth = 0;
+        for (int k = a + 2; k < t.Count && from < 0; k++)
+        {
+            if (t[k].IsOp("(")) depth++;
+            else if (t[k].IsOp(")")) depth--;
+            else if (depth == 0 && t[k].Is("FROM")) from = k;
+        }
+        if (from < 0 || from + 1 >= t.Count || !t[from + 1].IsName) return;
+        if (from + 2 < t.Count && !t[from + 2].Is("WHERE")) return;
+        var set = new List<string>();
+        var key = new List<string>();
+        foreach (var item in SqliteRewriter.Split(t, a + 2, from))
+        {
+            if (item.Count == 0 || !item[0].IsName) continue;
+            if (!(item.Count == 1 || (item.Count == 3 && item[1].Is("AS") && item[2].IsName) || (item.Count == 2 && item[1].IsName))) continue;
+            string column = item[0].Sql(), alias = "\"" + item[^1].Text + "\"";
+            set.Add($"{column} = NEW.{alias}");
+            key.Add($"{column} IS OLD.{alias}");
+        }
+        if (set.Count == 0) return;
+        using var cmd = _s.Connection.CreateCommand();
+        cmd.CommandText = $"CREATE TRIGGER \"{t[2].Text}_update\" INSTEAD OF UPDATE ON {t[2].Sql()} FOR EACH ROW BEGIN " +
+                          $"UPDATE {t[from + 1].Sql()} SET {string.Join(", ", set)} WHERE {string.Join(" AND ", key)}; END";
+        cmd.ExecuteNonQuery();
     }
 
     // ---- SQLite ----

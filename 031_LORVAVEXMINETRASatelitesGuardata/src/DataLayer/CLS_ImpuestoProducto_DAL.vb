@@ -134,11 +134,11 @@ Public Class CLS_ImpuestoProducto_DAL
                         Xml = Xmll.ToString().Trim()
                     End If
                     If Not String.IsNullOrEmpty(Xml) Then
-                        Dim c1 As cfdv3_3.Comprobante = cfdv3_3.Comprobante.Deserialize(Xml)
+                        Dim c1 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.Deserialize(Xml)
                         If c1 IsNot Nothing Then
                             If c1.Conceptos IsNot Nothing Then
                                 If c1.Conceptos.Count > 0 Then
-                                    For Each concepto As cfdv3_3.ComprobanteConcepto In c1.Conceptos
+                                    For Each concepto As Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto In c1.Conceptos
                                         ' The anonymous type's IdDet is mutable, and the Find
                                         ' lambdas below read it.
                                         Dim det As New With {.IdDet = 0}

@@ -35,6 +35,8 @@ Public Class CLS_OptionTypeInfo
         Executable
         HidenOption
         ReportesIB
+        ''' <summary>A dashboard.</summary>
+        Dash
     End Enum
 
 
