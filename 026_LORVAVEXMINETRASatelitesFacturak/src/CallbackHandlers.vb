@@ -108,7 +108,7 @@ Public Delegate Sub CallbackHandler28(ByVal sender As Object, ByVal e As SerialK
 Public Delegate Sub CallbackHandler29(ByVal sender As Object, ByVal e As GetTellMeProjectsCompletedEventArgs)
 
 <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>
-Public Delegate Sub CallbackHandler30(ByVal sender As Object, ByVal e As SatelliteInfoCompletedEventArgs)
+Public Delegate Sub CallbackHandler30(ByVal sender As Object, ByVal e As mx.com.minetra.www.SatelliteInfoCompletedEventArgs)
 
 <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>
 Public Delegate Sub CallbackHandler31(ByVal sender As Object, ByVal e As GetVersionByLicenseAndProjectCompletedEventArgs)
