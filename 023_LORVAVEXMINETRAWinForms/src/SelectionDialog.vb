@@ -5,8 +5,8 @@
 Public Class SelectionDialog
     Inherits DevExpress.XtraEditors.XtraForm
 
-    Friend WithEvents lblTitle As Label
-    Friend WithEvents clbOptions As CheckedListBox
+    Public WithEvents lblTitle As Label
+    Public WithEvents clbOptions As CheckedListBox
     Friend WithEvents btnAccept As Button
     Friend WithEvents btnCancel As Button
 

@@ -12,7 +12,7 @@ Partial Module FormLauncher
             Dim bookId As Integer = New CLS_Book().GetId("REP_CFDI")
             If bookId > 0 Then
                 ' The modal book form is disposed once ShowDialog returns.
-                Using bookForm As New LORVAVEX.MINETRA.WinForms.eBook.BookForm
+                Using bookForm As New LORVAVEX.MINETRA.WinForms.eBook.xEBC110014
                     bookForm.BookId = bookId
                     bookForm.WindowState = FormWindowState.Normal
                     bookForm.ShowDialog()
@@ -232,7 +232,7 @@ Partial Module FormLauncher
                             End If
 
                             If comprobanteId > 0 Then
-                                Using xForm As New LORVAVEX.MINETRA.WinForms.eBook.BookForm
+                                Using xForm As New LORVAVEX.MINETRA.WinForms.eBook.xEBC110014
                                     xForm.BookId = eBill.OperationBook
                                     xForm.OnlyOneDocument = True
                                     xForm.DocumentNumber = comprobanteId

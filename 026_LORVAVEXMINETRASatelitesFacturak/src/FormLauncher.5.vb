@@ -143,7 +143,7 @@ Partial Module FormLauncher
 
         Try
 
-            Using _frm As New DataTableForm()
+            Using _frm As New DataTableViewerForm()
 
                 Dim _executeStoredProcedure As Boolean = False
 
@@ -151,7 +151,7 @@ Partial Module FormLauncher
                 ' empty table.
                 _selectRecord = CType(FindConfigEntry(Uuids, _executeStoredProcedure), DataTable)
 
-                _frm.a(_selectRecord)
+                _frm.LoadData(_selectRecord)
 
                 _frm.ShowDialog()
 

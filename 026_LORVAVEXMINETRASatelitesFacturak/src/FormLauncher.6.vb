@@ -106,8 +106,7 @@ Partial Module FormLauncher
 			BusinessLayer.CLS_ReceivedComprobanteBAL.SendReceivedReport(eReportDate, p_ReportType)
 
 		Catch ex As Exception
-			IO.File.AppendAllLines(Globalization.ResourcesManager.FilePath, _
-																	 New String() {Now.ToString & ex.Message})
+			CLS_EventLog.AppendToLogFile(Now.ToString & ex.Message)
 		End Try
 	End Sub
 

@@ -38,14 +38,14 @@ Public NotInheritable Class InvoiceImportForm
             LeerBarButtonItem.Enabled = False
             CrearTabla()
             ProcesarTabla()
-            FormLauncher.ShowClientSearchByRfc(Me, Me.Usability)
+            FormLauncher.LoadGridLayout(Me, GridView1)
         Catch ex As Exception
             MessageBox.Show("Sucedi&oacute; el siguiente error " + ex.Message)
         End Try
     End Sub
 
     Private Sub tbEXCEL_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
-        Call FormLauncher.ShowSeriesForm(Me, Me.Usability)
+        Call FormLauncher.SaveGridLayout(Me, GridView1)
     End Sub
 
     Private Sub LeerExcelSimpleBarButtonItem_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles ProcesarBarButtonItem.ItemClick

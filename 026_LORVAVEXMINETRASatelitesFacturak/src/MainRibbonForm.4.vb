@@ -50,7 +50,7 @@ Partial Public NotInheritable Class MainRibbonForm
         Try
             If _isIdle Then
                 _isIdle = False
-                Me.MainRibbon.SelectedPage = eFacturaskdb1
+                Me.MainRibbonControl.SelectedPage = RibbonPage1
                 PROCNASA.GLOBAL.gUsuario = New PROCNASA.Classes.CLS_USUARIO
                 VerifyLicense()
             End If
@@ -74,7 +74,7 @@ Partial Public NotInheritable Class MainRibbonForm
     End Sub
 
     Private Sub OnNewOperationClick(sender As Object, e As ItemClickEventArgs)
-        ModGlobal.PerformMenuNuevaOperacionClick(String.Empty, String.Empty)
+        FormLauncher.ShowInvoiceSelection(String.Empty, String.Empty)
     End Sub
 
     Private Sub OnStartupClick(sender As Object, e As ItemClickEventArgs)
@@ -139,10 +139,10 @@ Partial Public NotInheritable Class MainRibbonForm
         Try
             If PROCNASA.Funciones.login_(PROCNASA.GLOBAL.gUsuario) Then
                 If PROCNASA.GLOBAL.gUsuario IsNot Nothing AndAlso PROCNASA.GLOBAL.gUsuario.Login IsNot Nothing AndAlso PROCNASA.GLOBAL.gUsuario.Login <> String.Empty Then
-                    SubItemA.Caption = MyBase.Name
-                    SubItemB.Caption = String.Format(StringTable.a(-371915316), PROCNASA.GLOBAL.SateliteProductName, PROCNASA.GLOBAL.SateliteProductVersion)
-                    SubItemC.Caption = PROCNASA.GLOBAL.gUsuario.Nombre
-                    SubItemD.Caption = PROCNASA.GLOBAL.CONFIG.ProjectName
+                    BarStaticItem1.Caption = MyBase.Name
+                    BarStaticItem2.Caption = String.Format(StringTable.a(-371915316), PROCNASA.GLOBAL.SateliteProductName, PROCNASA.GLOBAL.SateliteProductVersion)
+                    BarStaticItem3.Caption = PROCNASA.GLOBAL.gUsuario.Nombre
+                    BarStaticItem4.Caption = PROCNASA.GLOBAL.CONFIG.ProjectName
                     Dim satellite As New CLS_SatelliteBAL()
                     Dim facturacion As New CLS_eFacturacion()
                     Try

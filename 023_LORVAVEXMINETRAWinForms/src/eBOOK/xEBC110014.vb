@@ -18,6 +18,9 @@ Namespace eBOOK
 
         Public Property DocumentNumber As Integer
 
+        ''' <summary>Link to the book's documentation that the program hands on (its argument "b").</summary>
+        Public Property UrlDocumentation As String
+
         Public Sub New()
             DocumentsGrid = New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .Name = "DocumentsGrid"}
             ClientSize = New Size(800, 500)

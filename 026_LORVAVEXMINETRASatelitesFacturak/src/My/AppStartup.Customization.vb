@@ -213,7 +213,7 @@ Partial Class MyApplication
                         End
 
                     Case "OPC025"
-                        Call ModGlobal.PerformMenuNuevaOperacionClick(productName, productVersion)
+                        Call FormLauncher.ShowInvoiceSelection(productName, productVersion)
                         End
 
                     Case "OPC026", "OPC027"
@@ -820,7 +820,7 @@ Partial Class MyApplication
                         End
 
                     Case "OPC118"
-                        Call FormLauncher.ShowSeriesByOperation(Nothing, productName, productVersion)
+                        Call FormLauncher.ShowOperationSeries(Nothing, productName, productVersion)
                         End
 
                     Case "OPC119"

@@ -18,7 +18,7 @@ Namespace My
         
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.MainRibbonForm
+            Me.MainForm = Global.LORVAVEX.MINETRA.Satelites.Facturak.MainRibbonForm
         End Sub
     End Class
 End Namespace

@@ -11,6 +11,12 @@ namespace DevExpress.XtraBars
         {
             UserDefine = userDefine; Item = item; UserCaption = caption;
         }
+        public LinkPersistInfo(BarLinkUserDefines userDefine, BarItem item, string caption, bool beginGroup, bool mostRecentlyUsed,
+            bool visible, int width, System.Drawing.Image glyph, BarItemPaintStyle paintStyle)
+            : this(userDefine, item, caption)
+        {
+            BeginGroup = beginGroup;
+        }
 
         public BarItem Item { get; set; }
         internal bool BeginGroup { get; set; }

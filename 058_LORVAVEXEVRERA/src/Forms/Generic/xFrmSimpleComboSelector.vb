@@ -17,6 +17,19 @@ Namespace Forms.Generic
             Controls.AddRange(New Control() {InstructionsLabelControl, LabelControl, ComboBoxEdit, btnOk, btnCancel})
             AcceptButton = btnOk
             CancelButton = btnCancel
+            AddHandler btnOk.Click, AddressOf btnOk_Click
+        End Sub
+
+        ''' <summary>
+        ''' Whether a value must be chosen before OK closes the dialog.
+        ''' </summary>
+        Public Property IsMandatory As Boolean
+
+        Private Sub btnOk_Click(ByVal sender As Object, ByVal e As EventArgs)
+            If IsMandatory AndAlso ComboBoxEdit.SelectedIndex < 0 Then
+                MessageBox.Show("Please select a value to continue.")
+                DialogResult = DialogResult.None
+            End If
         End Sub
     End Class
 End Namespace

@@ -48,6 +48,7 @@ namespace DevExpress.XtraBars.Ribbon
         public BarItems Items { get { return items; } }
         public RibbonPageCollection Pages { get { return pages; } }
         public RibbonPageCategoryCollection PageCategories { get { return pageCategories; } }
+        public BarManagerCategoryCollection Categories { get; } = new BarManagerCategoryCollection();
         public RibbonQuickAccessToolbar Toolbar { get { return toolbar; } }
         public BarButtonItem ExpandCollapseItem { get; private set; }
         public BarEditItem SearchEditItem { get; private set; }

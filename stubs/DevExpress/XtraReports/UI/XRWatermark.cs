@@ -1,8 +1,7 @@
 // Stand-in for DevExpress DevExpress.XtraReports.UI.XRWatermark, written from this project's callers.
 namespace DevExpress.XtraReports.UI
 {
-    public class XRWatermark
+    public class XRWatermark : XtraPrinting.Drawing.PageWatermark
     {
-        public string Text { get; set; }
     }
 }

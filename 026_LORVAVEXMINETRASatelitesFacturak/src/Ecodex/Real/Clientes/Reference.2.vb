@@ -21,6 +21,10 @@ Public Class SolicitudTokenCertificado1
 	<System.ServiceModel.MessageBodyMemberAttribute([Namespace]:="http://Ecodex.WS.Model/2011/CFDI", Order:=0)>  _
 	Public SolicitudTokenCertificado As SolicitudTokenCertificado
 	
+	Public Sub New()
+	    MyBase.New
+	End Sub
+
 	Public Sub New(ByVal SolicitudTokenCertificado As SolicitudTokenCertificado)
 		MyBase.New
 		Me.SolicitudTokenCertificado = SolicitudTokenCertificado

@@ -35,6 +35,10 @@ Namespace Ecodex.Real.Timbrado
         ''' <summary>
         ''' Arguments are stored as given; nothing here is checked for Nothing.
         ''' </summary>
+        Public Sub New()
+            MyBase.New
+        End Sub
+
         Public Sub New(ClaveEmisor As String, ComprobanteXML As ComprobanteXML, RFC As String, TransaccionID As Long)
             MyBase.New
             Me.ClaveEmisor = ClaveEmisor
@@ -169,6 +173,10 @@ Namespace Ecodex.Real.Timbrado
         <System.ServiceModel.MessageBodyMemberAttribute([Namespace]:="http://Ecodex.WS.Model/2011/CFDI", Order:=3)>  _
         Public TransaccionID As Long
         
+        Public Sub New()
+            MyBase.New
+        End Sub
+
         Public Sub New(ClaveEmisor As String, ListadoCancelar() As System.Guid, RFC As String, TransaccionID As Long)
             MyBase.New
             Me.ClaveEmisor = ClaveEmisor
@@ -199,6 +207,10 @@ Namespace Ecodex.Real.Timbrado
         <System.ServiceModel.MessageBodyMemberAttribute([Namespace]:="http://Ecodex.WS.Model/2011/CFDI", Order:=4)>  _
         Public UUID As String
         
+        Public Sub New()
+            MyBase.New
+        End Sub
+
         Public Sub New(ClaveEmisor As String, RFC As String, TransaccionID As Long, TransaccionOriginal As Long, UUID As String)
             MyBase.New
             Me.ClaveEmisor = ClaveEmisor
@@ -222,6 +234,10 @@ Namespace Ecodex.Real.Timbrado
         <System.ServiceModel.MessageBodyMemberAttribute([Namespace]:="http://Ecodex.WS.Model/2011/CFDI", Order:=0)>  _
         Public TransaccionID As Long
         
+        Public Sub New()
+            MyBase.New
+        End Sub
+
         Public Sub New(TransaccionID As Long)
             MyBase.New
             Me.TransaccionID = TransaccionID

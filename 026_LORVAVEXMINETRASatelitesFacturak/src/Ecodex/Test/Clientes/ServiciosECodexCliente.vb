@@ -125,6 +125,10 @@ Namespace Ecodex.Test.Clientes
         <MessageBodyMember([Namespace]:="http://Ecodex.WS.Model/2011/CFDI", Order:=1)>
         Public TransaccionID As Long
 
+        Public Sub New()
+            MyBase.New
+        End Sub
+
         Public Sub New(ByVal RFC As String, ByVal TransaccionID As Long)
             MyBase.New()
             Me.RFC = RFC
@@ -222,6 +226,10 @@ Namespace Ecodex.Test.Clientes
         <MessageBodyMember([Namespace]:="http://Ecodex.WS.Model/2011/CFDI", Order:=0)>
         Public SolicitudRegistroCliente As SolicitudRegistroCliente
 
+        Public Sub New()
+            MyBase.New
+        End Sub
+
         Public Sub New(ByVal SolicitudRegistroCliente As SolicitudRegistroCliente)
             MyBase.New()
             Me.SolicitudRegistroCliente = SolicitudRegistroCliente
@@ -302,6 +310,10 @@ Namespace Ecodex.Test.Clientes
 
         <MessageBodyMember([Namespace]:="http://Ecodex.WS.Model/2011/CFDI", Order:=0)>
         Public SolicitudTokenCertificado As SolicitudTokenCertificado
+
+        Public Sub New()
+            MyBase.New
+        End Sub
 
         Public Sub New(ByVal SolicitudTokenCertificado As SolicitudTokenCertificado)
             MyBase.New()
