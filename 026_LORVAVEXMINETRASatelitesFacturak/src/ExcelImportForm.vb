@@ -200,7 +200,7 @@ Public NotInheritable Class ExcelImportForm
 
                                 Dim ClienteBAL As New CLS_ClienteBAL
 
-                                Cliente = ClienteBAL.ActualizaClienteOperacionExcel(Dtr.Item(7), Dtr.Item(6))
+                                Cliente = ClienteBAL.GetClienteByRfcNum_Doc(Dtr.Item(7), Dtr.Item(6))
 
                                 If Cliente Is Nothing Then
                                     MessageBox.Show("Fila " & indice & ":No se encontró Cliente con Número de Documento - " & Dtr.Item(6) & " ,con RFC - " & Dtr.Item(7) & "  en BD Minetra.", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -135,7 +135,7 @@ Partial Module FormLauncher
             Dim splash As New DevExpress.XtraSplashScreen.SplashScreenManager
             ' The splash is shown before the blocking download and closed after the optional
             ' success message. A False result shows no message here.
-            DevExpress.XtraSplashScreen.SplashScreenManager.ShowForm(GetType(SplashForm))
+            DevExpress.XtraSplashScreen.SplashScreenManager.ShowForm(GetType(LORVAVEX.MINETRA.WinForms.WaitForm1))
             Dim success = New CLS_CertificadoBAL().DownloadCertificatesFromSAT()
             If success Then
                 MessageBox.Show("Los certificados y claves se han instalado y registrado satisfactoriamente.")
@@ -218,7 +218,7 @@ Partial Module FormLauncher
                             Dim serie = New CLS_SerieBAL().GetSerie(eBill.cboSerie.SelectedValue)
                             Dim tipoCpb = New CLS_TipoComprobanteBAL().GetTipoComprobante(serie.OperationType)
 
-                            If tipoCpb.TipoOperacion = TipoOperacion.CuentasPorCobrar Then
+                            If tipoCpb.TipoOperacion = TipoOperacion.Factura Then
                                 Using cxcForm As New OperationForm
                                     cxcForm.OperationId = 0
                                     cxcForm.SerieInfo = serie

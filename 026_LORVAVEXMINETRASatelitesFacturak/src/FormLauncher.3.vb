@@ -107,8 +107,8 @@ Partial Module FormLauncher
         ' Only Emitido and Ambos are offered here. Received-only imports go through
         ' ShowCustomsImport or ShowFtpUpload, which fix Recibido themselves. The items are the
         ' enum values, so SelectedItem casts straight back.
-        selector.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.Emitido)
-        selector.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.Ambos)
+        selector.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
+        selector.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas)
         If selector.ShowDialog() = DialogResult.OK Then
             ' Without this check an OK with nothing chosen would reach the CType below. CType of
             ' Nothing to an enum gives its zero value, which would open the import with that
@@ -169,7 +169,7 @@ Partial Module FormLauncher
 
         ' Set after the auto-process flags, and always Recibido whatever the title. This launcher
         ' never imports issued invoices.
-        frm.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibido
+        frm.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
         If Not parentForm Is Nothing Then
             frm.MdiParent = parentForm
             frm.Show()
@@ -185,7 +185,7 @@ Partial Module FormLauncher
         ' Always auto-processes received invoices. OpcionBool only decides whether FTP is used,
         ' and Path is handed to the form as given.
         frm.AutoProcess = True
-        frm.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibido
+        frm.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
         frm.Path = Path
         frm.ActivarFTP = OpcionBool
         If Not parentForm Is Nothing Then

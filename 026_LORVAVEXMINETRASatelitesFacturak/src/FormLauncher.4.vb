@@ -96,7 +96,7 @@ Partial Friend Module FormLauncher
                                 ' GetNames lists them.
                                 Select Case CType(.ComboBoxEdit.SelectedIndex, CLS_AddendaInfo.eAddenda)
                                     ' These three options share one handler.
-                                    Case Is = CLS_AddendaInfo.eAddenda.Ceva, CLS_AddendaInfo.eAddenda.Telmex, CLS_AddendaInfo.eAddenda.TelmexV6
+                                    Case Is = CLS_AddendaInfo.eAddenda.DalvolioReverse, CLS_AddendaInfo.eAddenda.DalvolioConsolidado, CLS_AddendaInfo.eAddenda.DalvolioPieDeCamion
 
                                         VerifyDalvolioAddenda(pForm)
 
@@ -114,11 +114,11 @@ Partial Friend Module FormLauncher
                                         VerifyQualitasAddenda()
                                     Case Is = CLS_AddendaInfo.eAddenda.ArcelorMittal
                                         VerifyArcelorMittalAddenda()
-                                    Case Is = CLS_AddendaInfo.eAddenda.BookWellario
+                                    Case Is = CLS_AddendaInfo.eAddenda.Wellario
                                         VerifyWellarioStructure()
-                                    Case Is = CLS_AddendaInfo.eAddenda.BookLiverpool
+                                    Case Is = CLS_AddendaInfo.eAddenda.Liverpool
                                         VerifyLiverpoolStructure()
-                                    Case Is = CLS_AddendaInfo.eAddenda.BookAHMSA
+                                    Case Is = CLS_AddendaInfo.eAddenda.AHMSA
                                         SessionContext()
                                     Case Else
                                         MessageBox.Show(String.Empty)
@@ -187,13 +187,13 @@ Partial Friend Module FormLauncher
             ' nothing.
             Select Case lSelector.SelectedOption
                 Case "Clientes"
-                    ShowStandardForm()
+                    ShowStandardForm(Nothing)
                 Case "Empresas"
                     ShowCustomerForm(Nothing)
                 Case "Series"
-                    ShowSeriesForm()
+                    ShowSeriesForm(Nothing)
                 Case "Admin de Certificados"
-                    ShowFec101010()
+                    ShowFec101010(Nothing)
             End Select
         End If
     End Sub
@@ -222,7 +222,7 @@ Partial Friend Module FormLauncher
                     End If
                     ' CFD 4.0 uses its own warning form, and every other version uses the older
                     ' one.
-                    If gGeneralConfig.CFDVersion = eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDv40 Then
+                    If gGeneralConfig.CFDVersion = eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_3_3_CFDI_PAC_2017 Then
                         Using lFrm As New xFEC260010
                             lFrm.ShowDialog()
                         End Using
@@ -485,7 +485,7 @@ Partial Friend Module FormLauncher
             If lConfigGeneral IsNot Nothing Then
                 ' Only version 2.2 is blocked. A missing configuration allows issuing, but an
                 ' error returns False.
-                If lConfigGeneral.CFDVersion = eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDv22 Then
+                If lConfigGeneral.CFDVersion = eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_2_2_CFD_2012 Then
                     MessageBox.Show("No se puede emitir facturas en la versión 2.2.",
                                     "Advertencia", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     lReturn = False

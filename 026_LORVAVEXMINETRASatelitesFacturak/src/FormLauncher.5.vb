@@ -50,7 +50,7 @@ Partial Module FormLauncher
         Dim _seriees As String()
         Dim _foolios As String()
         Dim _serieBalance As CLS_SerieBAL
-        Dim _client As CLS_ClientInfo
+        Dim _client As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo
         Dim _book As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client
         Dim _recepcionPagos As CLS_RecepcionPagos
 
@@ -621,8 +621,8 @@ Partial Module FormLauncher
 
             Dim _pagos As New CLS_InvoicesPagos()
 
-            Dim _configBAL As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL =
-                New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL()
+            Dim _configBAL As CLS_GeneralConfigBAL =
+                New CLS_GeneralConfigBAL()
 
             _config = _configBAL.LoadGeneralConfiguracion()
 
