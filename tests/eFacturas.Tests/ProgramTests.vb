@@ -1,0 +1,80 @@
+Imports System.Reflection
+Imports LORVAVEX.MINETRA.Satelites.Facturak
+
+''' <summary>
+''' eFacturas.exe: a command given on its command line runs behind the sign-in and the product's
+''' expiry check, the expiry check refuses an expired product, and the main window's handlers open
+''' their forms in it.
+''' </summary>
+Public Class ProgramTests
+
+    ''' <summary>The configuration the start reads (FAC300.config beside the program), on the stand-in.</summary>
+    Private Shared Function WriteConfig(ByVal StandIn As SqlServerStandIn, ByVal Folder As String) As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99
+        Dim Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = StandIn.Config()
+        Dim Written As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("FAC300", Folder)
+        Written.Server = Config.Server : Written.Username = Config.Username : Written.Password = Config.Password : Written.DbSystem = Config.DbSystem
+        Written.ServerPassword = Config.ServerPassword : Written.UsernamePassword = Config.UsernamePassword : Written.PasswordPassword = Config.PasswordPassword : Written.DbPass = Config.DbPass
+        Written.ServerEstuder = Config.ServerEstuder : Written.UsernameEstuder = Config.UsernameEstuder : Written.PasswordEstuder = Config.PasswordEstuder : Written.DbEstuder = Config.DbEstuder
+        Written.ProjectCode = "1" : Written.ProjectName = "Demo"
+        Written.LoadXMLSchema() : Written.Save()
+        Return Written
+    End Function
+
+    <Fact>
+    Public Sub A_command_on_the_command_line_runs_for_the_signed_in_user()
+        Dim Program As String = GetType(MainRibbonForm).Assembly.Location
+        Dim WorkFolder As String = Path.Combine(Path.GetTempPath(), "efacturas-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(WorkFolder)
+        Using StandIn As New SqlServerStandIn()
+            WriteConfig(StandIn, Path.GetDirectoryName(Program))
+            ' OPC133: the pending invoices are looked for to send by mail; the run ends in the log.
+            Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" admin admin OPC133", Program)) With {.UseShellExecute = False, .WorkingDirectory = WorkFolder}
+            Start.EnvironmentVariables("MONO_IOMAP") = "all"
+            Using Run As Process = Process.Start(Start)
+                Dim Ended As Boolean = Run.WaitForExit(120000)
+                If Not Ended Then Run.Kill()
+                Assert.True(Ended, "eFacturas did not end its command")
+            End Using
+        End Using
+        Dim Log As String = String.Join(Environment.NewLine, Directory.GetFiles(WorkFolder, "*.txt", SearchOption.AllDirectories).Select(AddressOf File.ReadAllText))
+        Directory.Delete(WorkFolder, True)
+        Assert.Contains("comprobantes por correo", Log)
+    End Sub
+
+    <Fact>
+    Public Sub The_expiry_check_refuses_a_product_expired_without_a_serial_after_three_warnings()
+        Using StandIn As New SqlServerStandIn()
+            Dim Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = StandIn.Config()
+            Config.CONN_STRING_SIST = Config.EstuderConnectionString
+            Config.CONN_STRING_PASS = Config.PassConnectionString
+            Config.CONN_STRING_BOOK = Config.SystemConnectionString
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = Config
+            LORVAVEX.EVRERA.GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin")
+            Dim Product As String = New BusinessLayer.AssemblyStructures.CLS_eFacturacion().GetAssemblyName()
+            Using Insert As New Data.SqlClient.SqlCommand("INSERT INTO Satelites (ProgramCode, SerialKey, IsActive, ExpirationDate) VALUES (@Code, '', 1, @Expired)")
+                Insert.Parameters.AddWithValue("@Code", Product)
+                Insert.Parameters.AddWithValue("@Expired", Today.AddDays(-30))
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(Insert, Config.EstuderConnectionString)
+            End Using
+            Dim Check As New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_SatelliteBAL()
+            Using Closer As New DialogCloser()
+                ' Three warnings are shown and logged; the fourth start is refused.
+                For Warning As Integer = 1 To 3
+                    Assert.True(Check.VerifyProductExpiration(Product))
+                Next
+                Assert.False(Check.VerifyProductExpiration(Product))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub The_main_windows_handler_opens_the_products_catalogue_in_it()
+        Using Window As New MainRibbonForm(), Closer As New DialogCloser()
+            Dim Handler As MethodInfo = GetType(MainRibbonForm).GetMethod("OnFormStartClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Handler.Invoke(Window, {Window, New DevExpress.XtraBars.ItemClickEventArgs(Nothing, Nothing)})
+            Application.DoEvents()
+            Assert.Single(Window.MdiChildren.OfType(Of eFacturasWinForms.xFEC230011)())
+        End Using
+    End Sub
+
+End Class
