@@ -106,3 +106,31 @@ End Class
 Public Class xFEC540111
     Inherits PaymentForm
 End Class
+
+' Windows that ValidaNET opens (its codes 63, 63.12, 63.14, 82, 82.04).
+
+Public Class xFEC630010
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+End Class
+
+Public Class xFEC630012
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+End Class
+
+Public Class xFEC630014
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+End Class
+
+Public Class xFEC820010
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+End Class
+
+Public Class xFEC820210
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+
+    Public Enum TypeSource
+        ValidaNET
+    End Enum
+
+    Public Property SourceDataFrom As TypeSource
+End Class
