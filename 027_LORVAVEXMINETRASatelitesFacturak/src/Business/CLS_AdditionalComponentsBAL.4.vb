@@ -17,6 +17,21 @@ Namespace Business
     Partial Public Class CLS_AdditionalComponentsBAL
         Partial Public Class eProductSupplier
             Inherits eBook.BusinessLayer.DefaultBooks.CLS_ProductSupplier
+            ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+            Private Const KFiscalDefaultSubset As String = "KFiscalDefaultSubset"
+            Private Const KFiscalModuleAlias As String = "KFiscalModuleAlias"
+            Private Const KProductSupplierAppliedCurrencyCode As String = "KProductSupplierAppliedCurrencyCode"
+            Private Const KProductSupplierBookAlias As String = "KProductSupplierBookAlias"
+            Private Const KProductSupplierCode As String = "KProductSupplierCode"
+            Private Const KProductSupplierCurrencyCode As String = "KProductSupplierCurrencyCode"
+            Private Const KProductSupplierDescInt As String = "KProductSupplierDescInt"
+            Private Const KProductSupplierDescription As String = "KProductSupplierDescription"
+            Private Const KProductSupplierDocumentNumber As String = "KProductSupplierDocumentNumber"
+            Private Const KProductSupplierSupplierName As String = "KProductSupplierSupplierName"
+            Private Const KProductSupplierSupplierTaxId As String = "KProductSupplierSupplierTaxId"
+            Private Const KProductSupplierUnit As String = "KProductSupplierUnit"
+            Private Const KProductSupplierUnitPrice As String = "KProductSupplierUnitPrice"
+            Private Const KProductSupplierView As String = "KProductSupplierView"
 
 #Region "Set Default ProductSupplier Template"
 
@@ -218,9 +233,9 @@ Namespace Business
                                         ' file has a single issuer, so every row in the table
                                         ' carries the same tax ID. The value sits inside single
                                         ' quotes in the DataTable filter expression.
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = sqlEscape(ProductSupplierCode)
                                             RowData(KProductSupplierUnit) = sqlEscape(concepto.unidad)
                                             RowData(KProductSupplierDescription) = sqlEscape(concepto.descripcion)
@@ -264,9 +279,9 @@ Namespace Business
                                                                                                                       .RFCProveedor = ComprobanteXML.Emisor.Rfc})
 
                                     If prodList Is Nothing OrElse prodList.Count <= 0 Then
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & concepto.NoIdentificacion & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & concepto.NoIdentificacion & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = ProductSupplierCode
                                             RowData(KProductSupplierUnit) = concepto.Unidad
                                             RowData(KProductSupplierDescription) = concepto.Descripcion
@@ -319,9 +334,9 @@ Namespace Business
                                                                                                                       Transaction)
 
                                     If prodList Is Nothing OrElse prodList.Count <= 0 Then
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.noIdentificacion) & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = sqlEscape(ProductSupplierCode)
                                             RowData(KProductSupplierUnit) = sqlEscape(concepto.unidad)
                                             RowData(KProductSupplierDescription) = sqlEscape(concepto.descripcion)
@@ -360,9 +375,9 @@ Namespace Business
                                                                                                                       Transaction)
 
                                     If prodList Is Nothing OrElse prodList.Count <= 0 Then
-                                        Dim ProductRows As Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.NoIdentificacion) & "'")
+                                        Dim ProductRows As System.Data.DataRow() = ProductSupplierBk.HeaderTable.Select(KProductSupplierCode & " = '" & sqlEscape(concepto.NoIdentificacion) & "'")
                                         If ProductRows Is Nothing OrElse ProductRows.Count <= 0 Then
-                                            Dim RowData As Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
+                                            Dim RowData As System.Data.DataRow = ProductSupplierBk.HeaderTable.NewRow
                                             RowData(KProductSupplierCode) = ProductSupplierCode
                                             RowData(KProductSupplierUnit) = concepto.Unidad
                                             RowData(KProductSupplierDescription) = concepto.Descripcion
