@@ -22,6 +22,8 @@ Public Class eFacturasForm
     Public Property ViewSeries As String = String.Empty
 
     Public Sub New()
+        Name = [GetType]().Name
+        Text = Name
         Dim category As New RibbonPageCategory With {.Text = "eFacturas"}
         category.Pages.Add(RibbonPageGeneral)
         RibbonControl.PageCategories.Add(category)
@@ -75,7 +77,6 @@ Public Class eFacturasForm
     End Function
 
     Private Sub eFacturasForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        If String.IsNullOrEmpty(Text) Then Text = Name
         Run(AddressOf ShowData)
     End Sub
 
