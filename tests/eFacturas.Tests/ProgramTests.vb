@@ -51,10 +51,12 @@ Public Class ProgramTests
             LORVAVEX.EVRERA.GLOBAL.CONFIG = Config
             LORVAVEX.EVRERA.GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin")
             Dim Product As String = New BusinessLayer.AssemblyStructures.CLS_eFacturacion().GetAssemblyName()
-            Using Insert As New Data.SqlClient.SqlCommand("INSERT INTO Satelites (ProgramCode, SerialKey, IsActive, ExpirationDate) VALUES (@Code, '', 1, @Expired)")
+            Using Connection As New Data.SqlClient.SqlConnection(Config.EstuderConnectionString),
+                  Insert As New Data.SqlClient.SqlCommand("INSERT INTO Satelites (ProgramCode, SerialKey, IsActive, ExpirationDate) VALUES (@Code, '', 1, @Expired)", Connection)
                 Insert.Parameters.AddWithValue("@Code", Product)
                 Insert.Parameters.AddWithValue("@Expired", Today.AddDays(-30))
-                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(Insert, Config.EstuderConnectionString)
+                Connection.Open()
+                Insert.ExecuteNonQuery()
             End Using
             Dim Check As New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_SatelliteBAL()
             Using Closer As New DialogCloser()
