@@ -26,10 +26,10 @@ Public Class ProgramTests
         Dim WorkFolder As String = Path.Combine(Path.GetTempPath(), "efacturas-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(WorkFolder)
         Using StandIn As New SqlServerStandIn()
-            WriteConfig(StandIn, Path.GetDirectoryName(Program))
+            ' The folder is named as the program names it (StartupPath & ""), so that both find the same file.
+            WriteConfig(StandIn, Path.GetDirectoryName(Program) & "")
             ' OPC133: the pending invoices are looked for to send by mail; the run ends in the log.
             Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" admin admin OPC133", Program)) With {.UseShellExecute = False, .WorkingDirectory = WorkFolder}
-            Start.EnvironmentVariables("MONO_IOMAP") = "all"
             Using Run As Process = Process.Start(Start)
                 Dim Ended As Boolean = Run.WaitForExit(120000)
                 If Not Ended Then Run.Kill()
