@@ -26,7 +26,7 @@ Public Class ProgramTests
         Dim WorkFolder As String = Path.Combine(Path.GetTempPath(), "efacturas-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(WorkFolder)
         Using StandIn As New SqlServerStandIn()
-            ' The folder is named as the program names it (StartupPath & ""), so that both find the same file.
+            ' The folder is named as the program names it (StartupPath & "\"), so that both find the same file.
             WriteConfig(StandIn, Path.GetDirectoryName(Program) & "\")
             ' OPC133: the pending invoices are looked for to send by mail; the run ends in the log.
             Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" admin admin OPC133", Program)) With {.UseShellExecute = False, .WorkingDirectory = WorkFolder}
