@@ -14,6 +14,9 @@ Imports LORVAVEX.EVRERA.EntityObjects
 Namespace Business
 
 	Public Class CLS_CFDITipoComprobanteBAL
+	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
+	    Private Const GetCatalogoTipoComprobanteXlsx As String = "GetCatalogoTipoComprobanteXlsx"
 
 
 		Public Const m_Version As String = "4.4.5.9"
@@ -98,7 +101,7 @@ Namespace Business
 				book.Name = "Book_" + m_BookName
 				book.HeaderTableName = "Book_" + m_BookName
 
-				Dim template As New CLS_Template
+				Dim template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
 				template.Description = "Book_" + m_BookName
 				template.Fields = GetTemplateFieldCollection()
 				template.Version = "Template_" + m_BookName
@@ -169,5 +172,7 @@ Namespace Business
 		End Function
 
 
+	    ''' <summary>The kinds of document of the SAT catalogue rows.</summary>
+	    Private NotInheritable Class CFDITipoDocumento_2022 : Public Const Comprobante As String = "Comprobante" : End Class
 	End Class
 End Namespace

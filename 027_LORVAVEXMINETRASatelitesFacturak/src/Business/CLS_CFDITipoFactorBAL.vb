@@ -16,6 +16,9 @@ Imports LORVAVEX.EVRERA.EntityObjects
 Namespace Business
 
 	Public Class CLS_CFDITipoFactorBAL
+	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
+	    Private Const GetCatalogoTipoFactorXlsx As String = "GetCatalogoTipoFactorXlsx"
 		Public Const m_Version As String = "4.4.5.9"
 		Public Const m_BookName As String = "CFDITipoFactor"
 		Private mDAL As CLS_CFDITipoFactorDAL
@@ -44,7 +47,7 @@ Namespace Business
 		'Obtener de la plantilla los campos de factor de subtotal y descuento
 		'Actualizar ayuda para que no autocomplete y no ser editable
 		Public Sub GetOrCreateTipoFactorPefacturaAyuda()
-			Dim oLibro As CLS_Book = New CLS_Book
+			Dim oLibro As CoreFoundation.eBook.BusinessLayer.CLS_Book = New CoreFoundation.eBook.BusinessLayer.CLS_Book
 			Dim oSerieBal As CLS_SerieBAL = New CLS_SerieBAL
 			Dim oTemplateField As CLS_Template_Fields
 			Dim oTemplateFieldColl As CLS_Template_Field_Collection
@@ -147,7 +150,7 @@ Namespace Business
 				book.Name = "Book_" + m_BookName
 				book.HeaderTableName = "Book_" + m_BookName
 
-				Dim template As New CLS_Template
+				Dim template As New CoreFoundation.eBook.BusinessLayer.CLS_Template
 				template.Description = "Book_" + m_BookName
 				template.Fields = GetTemplateFieldCollection()
 				template.Version = "Template_" + m_BookName
@@ -217,5 +220,7 @@ Namespace Business
 		End Function
 
 
+	    ''' <summary>The kinds of help of the SAT catalogue rows.</summary>
+	    Private NotInheritable Class CFDITipoAyuda_2022 : Public Const TipoFactor As String = "TipoFactor" : End Class
 	End Class
 End Namespace

@@ -38,6 +38,25 @@ Public Class CLS_ReportInfo
         ReportesInternos
         ''' <summary>A report of the records an SQL statement selects.</summary>
         Records
+        ' Members the callers name that this enumeration lacked.
+        AdHoc
+        eReportFromSQL
+        Interno
+        MainReport
+        Query
+        SQL
+        SQLQuery
+        SqlStatement
+        Standard
+        Table
+        ''' <summary>Guardata's names: a report laid out by a Crystal Reports file kept with it; the script,
+        ''' stored-procedure, CTE and horizontal (pivoted) reports; a report without a kind of its own is a user's.</summary>
+        Crystal
+        _Script
+        Store_Procedure
+        CTE
+        Horizontal
+        none = ReportesDeUsuario
     End Enum
 
     Public Property Id As Integer

@@ -12,6 +12,17 @@ Namespace DataLayer.Soldenia
     ''' </summary>
     Public Class CLS_SoldeniaOperacionDAO
         Inherits CLS_OperacionDAO
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const CONST_HeaderFechaDocumento As String = "CONST_HeaderFechaDocumento"
+        Private Const CONST_HeaderFormaPago As String = "CONST_HeaderFormaPago"
+        Private Const CONST_HeaderIDCampo As String = "CONST_HeaderIDCampo"
+        Private Const CONST_HeaderMetodoPago As String = "CONST_HeaderMetodoPago"
+        Private Const CONST_IsGenerated As String = "CONST_IsGenerated"
+        Private Const CONST_OperacionSubtotal As String = "CONST_OperacionSubtotal"
+        Private Const CONST_OperacionTotalImporte As String = "CONST_OperacionTotalImporte"
+        Private Const CONST_OperacionTotalIva As String = "CONST_OperacionTotalIva"
+        Private Const CONST_Receptor_DomFisc_NumExt As String = "CONST_Receptor_DomFisc_NumExt"
+        Private Const CONST_Receptor_DomFisc_NumInt As String = "CONST_Receptor_DomFisc_NumInt"
 
         ''' <summary>
         ''' Builds one header field list and one field list per detail line, then hands them to
@@ -55,34 +66,34 @@ Namespace DataLayer.Soldenia
                 values.Add(New CLS_FieldValues("ClaveMoneda", Constantes.ClaveMoneda))
                 values.Add(New CLS_FieldValues("NumeroOrden", .NumeroOrden))
                 values.Add(New CLS_FieldValues("MotivoDescuento", .MotivoDescuento))
-                values.Add(New CLS_FieldValues("DescuentoPorciento", .DescuentoPorciento, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("DescuentoImporte", .DescuentoImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TasaIVA", .TasaIva, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("Subtotal", .Subtotal, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalImporte", .TotalImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalIVA", .TotalIva, FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoPorciento", .DescuentoPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoImporte", .DescuentoImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TasaIVA", .TasaIva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("Subtotal", .Subtotal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalImporte", .TotalImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalIVA", .TotalIva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 values.Add(New CLS_FieldValues("Observaciones1", .Observaciones1))
                 values.Add(New CLS_FieldValues("Observaciones2", .Observaciones2))
                 values.Add(New CLS_FieldValues("Observaciones3", .Observaciones3))
                 values.Add(New CLS_FieldValues("Observaciones4", .Observaciones4))
-                values.Add(New CLS_FieldValues("SumaOfertas", .SumaOfertas, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("SumaHoja", .SumaHoja, FieldType.Numeric))
+                values.Add(New CLS_FieldValues("SumaOfertas", .SumaOfertas, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("SumaHoja", .SumaHoja, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 ' AgenteClave is the only header value typed as Integer; the other amounts use
                 ' Numeric.
-                values.Add(New CLS_FieldValues("AgenteClave", .AgenteClave, FieldType.Integer))
+                values.Add(New CLS_FieldValues("AgenteClave", .AgenteClave, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
                 values.Add(New CLS_FieldValues("AgenteNombre", .AgenteNombre))
                 values.Add(New CLS_FieldValues("Ruta", .Ruta))
-                values.Add(New CLS_FieldValues("TotalGravado0", .TotalGravado0, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalGravado10", .TotalGravado10, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalGravado15", .TotalGravado15, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalIva10", .TotalIva10, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalIva15", .TotalIva15, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("DescuentoEspecialImporte", .DescuentoEspecialImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("DescuentoEspecialPorciento", .DescuentoEspecialPorciento, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("CastigoImporte", .CastigoImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("CastigoPorciento", .CastigoPorciento, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("FalsoManejoImporte", .FalsoManejoImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("FalsoManejoPorciento", .FalsoManejoPorciento, FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalGravado0", .TotalGravado0, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalGravado10", .TotalGravado10, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalGravado15", .TotalGravado15, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalIva10", .TotalIva10, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalIva15", .TotalIva15, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoEspecialImporte", .DescuentoEspecialImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoEspecialPorciento", .DescuentoEspecialPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("CastigoImporte", .CastigoImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("CastigoPorciento", .CastigoPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("FalsoManejoImporte", .FalsoManejoImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("FalsoManejoPorciento", .FalsoManejoPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 ' Only four delivery fields are persisted; other EntregarA address parts are not
                 ' written.
                 values.Add(New CLS_FieldValues("EntregarA_NombreComercial", .EntregarA.NombreComercial))
@@ -98,23 +109,23 @@ Namespace DataLayer.Soldenia
                 Dim detValues As New List(Of CLS_FieldValues)
                 With detset
                     ' Identificacion is stored as an integer article code.
-                    detValues.Add(New CLS_FieldValues("CodigoArticulo", .Identificacion, FieldType.Integer))
+                    detValues.Add(New CLS_FieldValues("CodigoArticulo", .Identificacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
                     ' The line quantity is written to the ClaveUnidad column as a number, and
                     ' Unidad is always written as an empty string. Readers of the book must take
                     ' quantity from ClaveUnidad.
-                    detValues.Add(New CLS_FieldValues("ClaveUnidad", .Cantidad, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("ClaveUnidad", .Cantidad, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("Unidad", ""))
                     detValues.Add(New CLS_FieldValues("Descripcion", .Descripcion))
-                    detValues.Add(New CLS_FieldValues("ValorUnitario", .ValorUnitario, FieldType.Numeric))
-                    detValues.Add(New CLS_FieldValues("Importe", .Importe, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("ValorUnitario", .ValorUnitario, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("Importe", .Importe, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("ClaveGrupo", .ClaveGrupo))
                     detValues.Add(New CLS_FieldValues("Laboratorio", .Laboratorio))
-                    detValues.Add(New CLS_FieldValues("IvaPorciento", .IvaPorciento, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("IvaPorciento", .IvaPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("Obsequio", .Obsequio))
                     detValues.Add(New CLS_FieldValues("Ubicacion", .Ubicacion))
-                    detValues.Add(New CLS_FieldValues("MargenFarmacia", .MargenFarmacia, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("MargenFarmacia", .MargenFarmacia, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("Codigo", .Codigo))
-                    detValues.Add(New CLS_FieldValues("PrecioPublico", .PrecioPublico, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("PrecioPublico", .PrecioPublico, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 End With
                 dvalues.Add(detValues)
             Next
@@ -160,34 +171,34 @@ Namespace DataLayer.Soldenia
                 values.Add(New CLS_FieldValues("MetodoPago", .MetodoPago))
                 values.Add(New CLS_FieldValues("FormaPago", .FormaPago))
                 values.Add(New CLS_FieldValues("ClaveMoneda", Constantes.ClaveMoneda))
-                values.Add(New CLS_FieldValues("TasaIVA", .TasaIva, FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TasaIVA", .TasaIva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 values.Add(New CLS_FieldValues("NumeroOrden", .NumeroOrden))
                 values.Add(New CLS_FieldValues("MotivoDescuento", .MotivoDescuento))
-                values.Add(New CLS_FieldValues("DescuentoPorciento", .DescuentoPorciento, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("DescuentoImporte", .DescuentoImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("Subtotal", .Subtotal, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalImporte", .TotalImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalIVA", .TotalIva, FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoPorciento", .DescuentoPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoImporte", .DescuentoImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("Subtotal", .Subtotal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalImporte", .TotalImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalIVA", .TotalIva, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 values.Add(New CLS_FieldValues("Observaciones1", .Observaciones1))
                 values.Add(New CLS_FieldValues("Observaciones2", .Observaciones2))
                 values.Add(New CLS_FieldValues("Observaciones3", .Observaciones3))
                 values.Add(New CLS_FieldValues("Observaciones4", .Observaciones4))
-                values.Add(New CLS_FieldValues("SumaOfertas", .SumaOfertas, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("SumaHoja", .SumaHoja, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("AgenteClave", .AgenteClave, FieldType.Integer))
+                values.Add(New CLS_FieldValues("SumaOfertas", .SumaOfertas, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("SumaHoja", .SumaHoja, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("AgenteClave", .AgenteClave, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
                 values.Add(New CLS_FieldValues("AgenteNombre", .AgenteNombre))
                 values.Add(New CLS_FieldValues("Ruta", .Ruta))
-                values.Add(New CLS_FieldValues("TotalGravado0", .TotalGravado0, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalGravado10", .TotalGravado10, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalGravado15", .TotalGravado15, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalIva10", .TotalIva10, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("TotalIva15", .TotalIva15, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("DescuentoEspecialImporte", .DescuentoEspecialImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("DescuentoEspecialPorciento", .DescuentoEspecialPorciento, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("CastigoImporte", .CastigoImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("CastigoPorciento", .CastigoPorciento, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("FalsoManejoImporte", .FalsoManejoImporte, FieldType.Numeric))
-                values.Add(New CLS_FieldValues("FalsoManejoPorciento", .FalsoManejoPorciento, FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalGravado0", .TotalGravado0, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalGravado10", .TotalGravado10, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalGravado15", .TotalGravado15, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalIva10", .TotalIva10, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("TotalIva15", .TotalIva15, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoEspecialImporte", .DescuentoEspecialImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("DescuentoEspecialPorciento", .DescuentoEspecialPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("CastigoImporte", .CastigoImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("CastigoPorciento", .CastigoPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("FalsoManejoImporte", .FalsoManejoImporte, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                values.Add(New CLS_FieldValues("FalsoManejoPorciento", .FalsoManejoPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 values.Add(New CLS_FieldValues("EntregarA_NombreComercial", .EntregarA.NombreComercial))
                 values.Add(New CLS_FieldValues("EntregarA_Nombre", .EntregarA.RazonSocial))
                 values.Add(New CLS_FieldValues("EntregarA_DomFisc_Colonia", .EntregarA.DomicilioFical.Colonia))
@@ -198,20 +209,20 @@ Namespace DataLayer.Soldenia
             For Each detset As CLS_OperacionDetalleInfo In OperacionInfo.Detalle
                 Dim detValues As New List(Of CLS_FieldValues)
                 With detset
-                    detValues.Add(New CLS_FieldValues("CodigoArticulo", .Identificacion, FieldType.Integer))
-                    detValues.Add(New CLS_FieldValues("ClaveUnidad", .Cantidad, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("CodigoArticulo", .Identificacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer))
+                    detValues.Add(New CLS_FieldValues("ClaveUnidad", .Cantidad, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("Unidad", ""))
                     detValues.Add(New CLS_FieldValues("Descripcion", .Descripcion))
-                    detValues.Add(New CLS_FieldValues("ValorUnitario", .ValorUnitario, FieldType.Numeric))
-                    detValues.Add(New CLS_FieldValues("Importe", .Importe, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("ValorUnitario", .ValorUnitario, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("Importe", .Importe, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("ClaveGrupo", .ClaveGrupo))
                     detValues.Add(New CLS_FieldValues("Laboratorio", .Laboratorio))
-                    detValues.Add(New CLS_FieldValues("IvaPorciento", .IvaPorciento, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("IvaPorciento", .IvaPorciento, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("Obsequio", .Obsequio))
                     detValues.Add(New CLS_FieldValues("Ubicacion", .Ubicacion))
-                    detValues.Add(New CLS_FieldValues("MargenFarmacia", .MargenFarmacia, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("MargenFarmacia", .MargenFarmacia, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     detValues.Add(New CLS_FieldValues("Codigo", .Codigo))
-                    detValues.Add(New CLS_FieldValues("PrecioPublico", .PrecioPublico, FieldType.Numeric))
+                    detValues.Add(New CLS_FieldValues("PrecioPublico", .PrecioPublico, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 End With
                 dvalues.Add(detValues)
             Next

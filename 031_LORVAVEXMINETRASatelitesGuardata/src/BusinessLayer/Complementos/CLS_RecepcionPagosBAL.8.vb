@@ -1,7 +1,7 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
-Namespace BusinessLayer.Complementos
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos
 
 
 	Partial Public Class CLS_RecepcionPagosBAL
@@ -126,7 +126,7 @@ Namespace BusinessLayer.Complementos
 					' ModuleName comes from the project resource, not from the AssemblyName
 					' argument. That argument only reaches the CLS_BookStructure constructor, so
 					' the two can differ.
-					.ModuleName = My.Resources.AssemblyName
+					.ModuleName = Facturak.My.Resources.AssemblyName
 				End With
 
 				Dim o_Template As New CLS_Template
@@ -613,7 +613,7 @@ Namespace BusinessLayer.Complementos
 					' As in GetBookStructure2, ModuleName is taken from the project resource,
 					' while the AssemblyName argument goes only to the CLS_BookStructure
 					' constructor.
-					.ModuleName = My.Resources.AssemblyName
+					.ModuleName = Facturak.My.Resources.AssemblyName
 				End With
 
 				Dim o_Template As New CLS_Template

@@ -3,6 +3,7 @@ Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.DIOT
 Imports LORVAVEX.EVRERA.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
+Imports CLS_HELP = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_HELP
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.EVRERA.BackgroundTask
 Imports LORVAVEX.EVRERA.DataAccess
@@ -1031,7 +1032,7 @@ Namespace BusinessLayer.DIOT
                         BookName = MaestraDal.GetHeaderTableName("gAduana_Permisos")
                         DIOTDAL.DeleteByClave(BookName, row)
                     Case CStr(CLS_DIOT_Info.Pedimentos.DIOT_IDLIPA)
-                        BookName = MaestraDal.GetHeaderTableName("gAduana_ObservacionesPedimento")
+                        BookName = MaestraDal.GetHeaderTableName("gAduana_IdentificadoresNivelPartida")
                         DIOTDAL.DeleteByClave(BookName, row)
                     Case CStr(CLS_DIOT_Info.Pedimentos.DIOT_CAGPA)
                         BookName = MaestraDal.GetHeaderTableName("gAduana_CuentasAduanerasGarantia")
