@@ -4,7 +4,7 @@ Imports DevExpress.XtraPivotGrid
 Imports LORVAVEX.MINETRA.WinForms
 Public Class CTRL_GeneralAgrupaciones
     Public Event FocuserRowChanged(sender As Object, e As System.EventArgs)
-    Private m_gMaestraList As List(Of Core.EntityObjects.CLS_gMaestraInfo)
+    Private m_gMaestraList As List(Of Facturak.Entity.CLS_gMaestraInfo)
     Public m_anio As Integer = 0
     Public m_Mes As String = ""
     Private LastUUID As String = ""
@@ -263,6 +263,15 @@ Public Class CTRL_GeneralAgrupaciones
     ''' </summary>
     Public Sub FocusedCellChanged()
         PivotGridControl1_FocusedCellChanged(Me, New EventArgs)
+    End Sub
+    ''' <summary>
+    ''' The chart's view types, offered in the combo (the designer starts it on Line).
+    ''' </summary>
+    Private Sub LoadComboInformation()
+        comboChartType.Properties.Items.AddRange([Enum].GetNames(GetType(DevExpress.XtraCharts.ViewType)))
+    End Sub
+    Private Sub comboBoxEdit2_SelectedIndexChanged(sender As Object, e As EventArgs)
+        chartControl1.SeriesTemplate.ChangeView(CType([Enum].Parse(GetType(DevExpress.XtraCharts.ViewType), comboChartType.Text), DevExpress.XtraCharts.ViewType))
     End Sub
     Private Sub SetProgramMessageToFront(Message As String)
         Try

@@ -37,7 +37,7 @@ Public Class eBookGeneralRibbonForm
     ''' Shows the message in the status bar and repaints it at once, so that it is seen while a
     ''' long task runs on the window's thread.
     ''' </summary>
-    Public Sub SetProgramMessage(ByVal Message As String)
+    Public Sub SetProgramMessage(Optional ByVal Message As String = "")
         ProgramMessageBarStaticItem.Caption = Message
         RibbonStatusBar.Refresh()
     End Sub

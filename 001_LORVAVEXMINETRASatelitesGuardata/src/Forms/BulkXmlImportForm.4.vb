@@ -100,7 +100,7 @@ Partial Public Class BulkXmlImportForm
                         ' Files are handled in batches of 100. Example: 250 files give batches
                         ' starting at 0, 100 and 200, and the last one stops when Input + x
                         ' reaches 250.
-                        For Input = 0 To XmlFilesList.Length - 1 Step 100
+                        For Input As Integer = 0 To XmlFilesList.Length - 1 Step 100
                             NewDataTable.Clear()
 
                             For x = 0 To 99

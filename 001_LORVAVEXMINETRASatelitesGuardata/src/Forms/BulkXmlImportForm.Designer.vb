@@ -52,7 +52,7 @@ Partial Class BulkXmlImportForm
         SearchBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
         PreviewBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
         ExcelBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
-        SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(GeneralWaitForm), True, True)
+        SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.LORVAVEX.MINETRA.WinForms.GeneralWaitForm), True, True)
         LargeImageCollection = New DevExpress.Utils.ImageCollection(components)
         LayoutControl1 = New DevExpress.XtraLayout.LayoutControl()
         ChkEValidaEstatusSAT = New DevExpress.XtraEditors.CheckEdit()

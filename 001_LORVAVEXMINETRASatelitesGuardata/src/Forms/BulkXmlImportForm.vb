@@ -60,12 +60,6 @@ Partial Public Class BulkXmlImportForm
     Private IsMisatix As Boolean = False
 
     ''' <summary>
-    ''' This is Nothing until the caller assigns it, so code reading it must allow for an unset
-    ''' value.
-    ''' </summary>
-    Public Property SucursalParam As String
-
-    ''' <summary>
     ''' InitializeComponent must run before any other member is used, because every WithEvents
     ''' control field stays Nothing until it assigns them.
     ''' </summary>

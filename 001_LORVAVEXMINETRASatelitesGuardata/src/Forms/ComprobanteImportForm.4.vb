@@ -180,7 +180,7 @@ Partial Public Class ComprobanteImportForm
                 Dim iConteoDocs As Integer = 0
                 Dim uuidDocs As String = maestraObj.uuid
 
-                For Each pv In listPagos
+                For Each pv As CLS_Pago In listPagos
                     ' The same maestraObj is reused for every payment, so the ID and payment
                     ' fields are set again on each pass.
                     maestraObj.ID = 0
@@ -293,7 +293,7 @@ Partial Public Class ComprobanteImportForm
                                     If newIDMerca > 0 Then
                                         If mer.DescripcionesEspecificas.Count > 0 Then
                                             BAL.DeleteComercioExterior("DescripcionEspecifica", newIDMerca)
-                                            For Each dec As Complementos.CLS_DescripcionEspecifica In mer.DescripcionesEspecificas
+                                            For Each dec As Facturak.Entity.CLS_DescripcionEspecifica In mer.DescripcionesEspecificas
                                                 dec.OperacionId = newIDMerca
                                                 BAL.Save_DescripcionEspecifica(dec, newIDMerca)
                                             Next
@@ -334,7 +334,7 @@ Partial Public Class ComprobanteImportForm
             Dim cfdset As New DataSet
             xmlNew.LoadXml(maestraObj.XML)
             Dim BALio As New CLS_IoXMLBAL
-            Dim comp = New Core.EntityObjects.CLS_ComprobanteInfo
+            Dim comp = New Facturak.CLS_ComprobanteInfo
             comp.CFDXML = maestraObj.XML
             BALio.RemoveAddendaNode(comp)
             BALio.RemoveComplementosNode(comp)

@@ -31,7 +31,7 @@ Partial Class ComprobanteImportForm
         Me.ExcelBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
         Me.RibbonPageGroup1 = New DevExpress.XtraBars.Ribbon.RibbonPageGroup()
         Me.WSBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
-        Me.SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(LORVAVEX.MINETRA.Satelites.Guardata.Forms.GeneralWaitForm), True, True)
+        Me.SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.LORVAVEX.MINETRA.WinForms.GeneralWaitForm), True, True)
         Me.LargeImageCollection = New DevExpress.Utils.ImageCollection()
         Me.LayoutControl1 = New DevExpress.XtraLayout.LayoutControl()
         Me.TipoDocumentoLookUpEdit = New DevExpress.XtraEditors.LookUpEdit()

@@ -80,11 +80,6 @@ Partial Public Class ComprobanteImportForm
 
 #Region "Public Properties"
 
-    ''' <summary>
-    ''' These are private auto-properties that start as Nothing and False.
-    ''' </summary>
-    Private Property SucursalParam As String
-    Private Property ImportXML As Boolean
 
 #End Region
 

@@ -3,7 +3,7 @@ Imports LORVAVEX.MINETRA.Satelites.Guardata.Core
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Classes
 Imports LORVAVEX.EVRERA.DataAccess
-Imports LORVAVEX.EVRERA.GLOBAL.CONFIG
+Imports LORVAVEX.EVRERA.GLOBAL
 
 
 Namespace Forms
@@ -18,15 +18,15 @@ Partial Public Class ComprobanteImportForm2
     Private Sub Import(ByVal Row As DataRow, ByVal Counter As Integer, ByVal BitacoraInfo As CLS_BitacoraInfo, ByVal ProcessedPath As String, ByVal ErrorPath As String)
         ' Every business layer object below is built from SystemConnectionString, so the selected
         ' database has to be put into it before they are created.
-        If SelectedConnectionString <> SystemConnectionString Then
-            SystemConnectionString = SelectedConnectionString
+        If SelectedConnectionString <> CONFIG.SystemConnectionString Then
+            CONFIG.SystemConnectionString = SelectedConnectionString
         End If
 
-        Dim BAL As New BusinessLayer.CLS_gMaestraBAL With {.ConnectionString = SystemConnectionString}
-        Dim gComprobanteBAL As New BusinessLayer.CLS_gComprobanteBAL With {.ConnectionString = SystemConnectionString}
-        Dim gTrasladosBAL As New BusinessLayer.CLS_gTrasladosBAL With {.ConnectionString = SystemConnectionString}
-        Dim gRetencionesBAL As New BusinessLayer.CLS_gRetencionesBAL With {.ConnectionString = SystemConnectionString}
-        Dim IoXMLBAL As New BusinessLayer.CLS_IoXMLBAL With {.ConnectionString = SystemConnectionString}
+        Dim BAL As New BusinessLayer.CLS_gMaestraBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim gComprobanteBAL As New BusinessLayer.CLS_gComprobanteBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim gTrasladosBAL As New BusinessLayer.CLS_gTrasladosBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim gRetencionesBAL As New BusinessLayer.CLS_gRetencionesBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim IoXMLBAL As New BusinessLayer.CLS_IoXMLBAL With {.ConnectionString = CONFIG.SystemConnectionString}
 
         Try
             ' Lets the form repaint between files. The Finally block does the same, so it also
@@ -45,14 +45,14 @@ Partial Public Class ComprobanteImportForm2
 
                     Row("ResultMessage") = "Procesando.."
                     If Row("Version") = 2.2 Then
-                        Dim gMaestraInfo As Core.EntityObjects.CLS_gMaestraInfo = Core.BusinessLayer.CLS_IoXMLBAL.CreategMaestraObject(Row, SystemConnectionString)
+                        Dim gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo = Core.BusinessLayer.CLS_IoXMLBAL.CreategMaestraObject(Row, CONFIG.SystemConnectionString)
                         Dim Comprobante As Core.EntityObjects.cfdv2_2.Comprobante = Core.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(Row("FullFileName"))
 
                         ' The file is already loaded at this point. A null master object is thrown
                         ' so that it goes through the Catch and the error folder.
                         If gMaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
 
-                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = SystemConnectionString}
+                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                         ' The receipt is saved first so that ClaveNomina is on the master object
                         ' before it is saved. TipoNomina reads the first concept, so a payroll
                         ' file with no concepts fails into the Catch.
@@ -70,7 +70,7 @@ Partial Public Class ComprobanteImportForm2
 
                         If IdgMaestra > 0 Then
                             Row("ResultMessage") = "Creando detalle.."
-                            Dim Info As Core.EntityObjects.CLS_gComprobanteInfo = _
+                            Dim Info As Facturak.Entity.CLS_gComprobanteInfo = _
                                 Core.BusinessLayer.CLS_IoXMLBAL.CreategComprobanteObject(Row, IdgMaestra, "2.2")
 
                             If Info Is Nothing Then Throw New Exception("Se ha producido un error por lo que no he podido guardar la informacion del comprobante.")
@@ -80,7 +80,7 @@ Partial Public Class ComprobanteImportForm2
                             ' The tax lists are built from the row, but they are only saved when
                             ' the loaded invoice has entries of that kind.
                             If Comprobante.Impuestos.Retenciones.Count > 0 Then
-                                Dim gRetencionesInfoList As List(Of Core.EntityObjects.CLS_gRetencionesInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosRetencionesComprobante(Row, IdgMaestra, "2.2")
+                                Dim gRetencionesInfoList As List(Of Facturak.Entity.CLS_gRetencionesInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosRetencionesComprobante(Row, IdgMaestra, "2.2")
 
                                 For Each gRetencionesInfo In gRetencionesInfoList
                                     gRetencionesBAL.Save(gRetencionesInfo)
@@ -88,7 +88,7 @@ Partial Public Class ComprobanteImportForm2
                             End If
 
                             If Comprobante.Impuestos.Traslados.Count > 0 Then
-                                Dim gTrasladosInfoList As List(Of Core.EntityObjects.CLS_gTrasladosInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosTrasladosComprobante(Row, IdgMaestra, "2.2")
+                                Dim gTrasladosInfoList As List(Of Facturak.Entity.CLS_gTrasladosInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosTrasladosComprobante(Row, IdgMaestra, "2.2")
 
                                 For Each gTrasladosInfo In gTrasladosInfoList
                                     gTrasladosBAL.Save(gTrasladosInfo)
@@ -103,7 +103,7 @@ Partial Public Class ComprobanteImportForm2
                         End If
 
                     ElseIf Row("Version") = 3.2 Then
-                        Dim gMaestraInfo As Core.EntityObjects.CLS_gMaestraInfo = Core.BusinessLayer.CLS_IoXMLBAL.CreategMaestraObject(Row, SystemConnectionString)
+                        Dim gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo = Core.BusinessLayer.CLS_IoXMLBAL.CreategMaestraObject(Row, CONFIG.SystemConnectionString)
                         Dim Comprobante As Core.EntityObjects.cfdv3_2.Comprobante = Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(Row("FullFileName"))
 
                         If gMaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
@@ -111,7 +111,7 @@ Partial Public Class ComprobanteImportForm2
                         ' The discount and the ISH tax have to be set before BAL.save, because the
                         ' master record is written only once.
                         gMaestraInfo.Descuento = GetDescuento32(Comprobante)
-                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = SystemConnectionString}
+                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
 
 
                         IoXMLBAL.SetImpuestoISH(gMaestraInfo, Comprobante)
@@ -136,7 +136,7 @@ Partial Public Class ComprobanteImportForm2
 
                         If IdgMaestra > 0 Then
                             Row("ResultMessage") = "Creando detalle.."
-                            Dim Info As Core.EntityObjects.CLS_gComprobanteInfo = _
+                            Dim Info As Facturak.Entity.CLS_gComprobanteInfo = _
                                 Core.BusinessLayer.CLS_IoXMLBAL.CreategComprobanteObject(Row, IdgMaestra, "3.2")
 
                             If Info Is Nothing Then Throw New Exception("Se ha producido un error por lo que no he podido guardar la informacion del comprobante.")
@@ -144,7 +144,7 @@ Partial Public Class ComprobanteImportForm2
                             gComprobanteBAL.Save(Info)
 
                             If Comprobante.Impuestos.Retenciones.Count > 0 Then
-                                Dim gRetencionesInfoList As List(Of Core.EntityObjects.CLS_gRetencionesInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosRetencionesComprobante(Row, IdgMaestra, "3.2")
+                                Dim gRetencionesInfoList As List(Of Facturak.Entity.CLS_gRetencionesInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosRetencionesComprobante(Row, IdgMaestra, "3.2")
 
                                 For Each gRetencionesInfo In gRetencionesInfoList
                                     gRetencionesBAL.Save(gRetencionesInfo)
@@ -157,7 +157,7 @@ Partial Public Class ComprobanteImportForm2
                                 ' invoice also has federal transfers.
                                 Dim ListaTraslados = IoXMLBAL.GetTrasladosLocales32(IdgMaestra, Comprobante)
 
-                                Dim gTrasladosInfoList As List(Of Core.EntityObjects.CLS_gTrasladosInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosTrasladosComprobante(Row, IdgMaestra, "3.2")
+                                Dim gTrasladosInfoList As List(Of Facturak.Entity.CLS_gTrasladosInfo) = Core.BusinessLayer.CLS_IoXMLBAL.ImpuestosTrasladosComprobante(Row, IdgMaestra, "3.2")
 
                                 gTrasladosInfoList.AddRange(ListaTraslados)
 
@@ -177,7 +177,7 @@ Partial Public Class ComprobanteImportForm2
                             If ComplementoComercioExterior IsNot Nothing Then
                                 If ComplementoComercioExterior.Count > 0 Then
                                     'Guardar tambien en gMaestra el de comercio exterior
-                                    Dim ComercioExteriorBAL = New BusinessLayer.CLS_gComercioExteriorBAL With {.ConnectionString = SystemConnectionString}
+                                    Dim ComercioExteriorBAL = New BusinessLayer.CLS_gComercioExteriorBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                                     ' The order matters. The goods need the saved
                                     ' ComercioExteriorId, and their descriptions need each
                                     ' MercanciaId.
@@ -224,7 +224,7 @@ Partial Public Class ComprobanteImportForm2
                                 FieldsList.Add(ProdProveedorCheckEdit.Checked)
                                 FieldsList.Add(ProdTrabajadorCheckEdit.Checked)
 
-                                Dim AddBAL As New BusinessLayer.CLS_AdditionalComponentsBAL With {.ConnectionString = SystemConnectionString}
+                                Dim AddBAL As New BusinessLayer.CLS_AdditionalComponentsBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                                 AddBAL.FillAdditionalBooks(Row("Origen"), Row("FullFileName"), FieldsList)
                             End If
 

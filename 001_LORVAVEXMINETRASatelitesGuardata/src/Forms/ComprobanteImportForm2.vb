@@ -108,12 +108,5 @@ Partial Public Class ComprobanteImportForm2
     ''' created, so it must be created before the first Add or lookup.
     ''' </summary>
     Private DictionaryFiles As Dictionary(Of String, List(Of IO.FileInfo))
-
-    ''' <summary>
-    ''' These auto-implemented properties are private. PastDays starts at 0 and IsAutomatic at False
-    ''' until something in the class sets them.
-    ''' </summary>
-    Private Property PastDays As Integer
-    Private Property IsAutomatic As Boolean
 End Class
 End Namespace

@@ -305,7 +305,7 @@ Public Class DatabaseImportConfigForm
         Try
             If ServerConfig.ServerConfig.Count > 0 Then
 
-                Dim oConfig As EntityObjects.CLS_ExternalTable_InfoServerConfig = ServerConfig.ServerConfig.Find(Function(x) x.Id = ConfigId AndAlso x.Key = ConfigKey)
+                Dim oConfig As Facturak.EntityObjects.CLS_ExternalTable_InfoServerConfig = ServerConfig.ServerConfig.Find(Function(x) x.Id = ConfigId AndAlso x.Key = ConfigKey)
 
                 If oConfig IsNot Nothing Then
                     With oConfig
@@ -333,7 +333,7 @@ Public Class DatabaseImportConfigForm
     Private Sub ReadControls()
         Try
 
-            Dim oConfig As EntityObjects.CLS_ExternalTable_InfoServerConfig = Nothing
+            Dim oConfig As Facturak.EntityObjects.CLS_ExternalTable_InfoServerConfig = Nothing
 
             If ServerConfig.ServerConfig.Count > 0 Then
                 oConfig = ServerConfig.ServerConfig.Find(Function(x) x.Id = ConfigId AndAlso x.Key = ConfigKey)
@@ -342,7 +342,7 @@ Public Class DatabaseImportConfigForm
             ' The first save creates the entry for this ConfigId and ConfigKey pair. Later saves
             ' update it in place.
             If oConfig Is Nothing Then
-                oConfig = New EntityObjects.CLS_ExternalTable_InfoServerConfig() With {
+                oConfig = New Facturak.EntityObjects.CLS_ExternalTable_InfoServerConfig() With {
                     .Id = ConfigId,
                     .Key = ConfigKey}
                 ServerConfig.ServerConfig.Add(oConfig)
@@ -360,12 +360,12 @@ Public Class DatabaseImportConfigForm
             End With
 
             If ServerConfig.BindingFields Is Nothing Then
-                ServerConfig.BindingFields = New List(Of EntityObjects.CLS_ExternalTable_InfoBindingFields)
+                ServerConfig.BindingFields = New List(Of Facturak.EntityObjects.CLS_ExternalTable_InfoBindingFields)
             End If
-            Dim oBindingFields As EntityObjects.CLS_ExternalTable_InfoBindingFields = Nothing
+            Dim oBindingFields As Facturak.EntityObjects.CLS_ExternalTable_InfoBindingFields = Nothing
             oBindingFields = ServerConfig.BindingFields.Find(Function(x) x.ConfigId = ConfigId AndAlso x.ConfigKey = ConfigKey)
             ' Holds the current layout's full field list.
-            Dim oLayaoutBindingFields As EntityObjects.CLS_ExternalTable_InfoBindingFields = BusinessLayer.CLS_InterfazSql_BAL.GetLayoutBindingFields
+            Dim oLayaoutBindingFields As Facturak.EntityObjects.CLS_ExternalTable_InfoBindingFields = BusinessLayer.CLS_InterfazSql_BAL.GetLayoutBindingFields
 
             If oBindingFields Is Nothing Then
                 ' With no saved mapping, the layout list itself is stored. The loop below then

@@ -4,7 +4,7 @@ Imports LORVAVEX.MINETRA.WinForms
 Namespace Forms
 Public Class GeneralSettingsForm
 
-    Private generalConfigInfo As Core.EntityObjects.CLS_GeneralConfigInfo
+    Private generalConfigInfo As Facturak.Entity.CLS_GeneralConfigInfo
 
     Private Sub GeneralSettingsForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
@@ -23,12 +23,12 @@ Public Class GeneralSettingsForm
             Try
                 Me.SetProgramMessage("Guardando informacion")
                 Dim oBAL As New Core.BusinessLayer.CLS_GeneralConfigBAL
-                If generalConfigInfo Is Nothing Then generalConfigInfo = New Core.EntityObjects.CLS_GeneralConfigInfo
+                If generalConfigInfo Is Nothing Then generalConfigInfo = New Facturak.Entity.CLS_GeneralConfigInfo
                 Dim bIsChangeFechaType As Boolean = False
                 ' The stored date type is read again from the business layer rather than taken
                 ' from generalConfigInfo. An empty stored value asks for no confirmation and sets
                 ' bIsChangeFechaType to False.
-                Dim _confiCFgInfo As Core.EntityObjects.CLS_GeneralConfigInfo = oBAL.GetGeneralConfig()
+                Dim _confiCFgInfo As Facturak.Entity.CLS_GeneralConfigInfo = oBAL.GetGeneralConfig()
                 If _confiCFgInfo IsNot Nothing Then
                     If Not String.IsNullOrEmpty(_confiCFgInfo.TipoFecha) Then
                         If Not String.Equals(_confiCFgInfo.TipoFecha, TipoFechaComboBoxEdit.SelectedItem.ToString) Then
@@ -96,7 +96,7 @@ Public Class GeneralSettingsForm
                     ' strings.
                     If String.IsNullOrEmpty(Me.generalConfigInfo.TipoFecha) Then Me.generalConfigInfo.TipoFecha = ""
                     If Not String.Equals(Me.generalConfigInfo.TipoFecha, Me.TipoFechaComboBoxEdit.SelectedItem.ToString) Then
-                        Dim gCLsMaestrainfo As New List(Of Core.EntityObjects.CLS_gMaestraInfo)
+                        Dim gCLsMaestrainfo As New List(Of Facturak.Entity.CLS_gMaestraInfo)
                         Dim gCls_gMaestraBAL As New Core.BusinessLayer.CLS_gMaestraBAL
                         gCLsMaestrainfo = gCls_gMaestraBAL.GetEntityObjects
                         Dim IndexCLsMaestra As Integer = 0
@@ -106,7 +106,7 @@ Public Class GeneralSettingsForm
                         SplashScreenManager1.SetWaitFormCaption("Espere un momento por favor...")
                         SplashScreenManager1.SetWaitFormDescription("Actualizando información de comprobantes.")
 
-                        For Each item As Core.EntityObjects.CLS_gMaestraInfo In gCLsMaestrainfo
+                        For Each item As Facturak.Entity.CLS_gMaestraInfo In gCLsMaestrainfo
                             IndexCLsMaestra += 1
                             ' For example, with 120 records the caption reads "Actualizando
                             ' información de comprobantes: 3 de 120" on the third.
@@ -210,7 +210,7 @@ Public Class GeneralSettingsForm
             End Try
 
             Try
-                Dim _aImportType() As String = [Enum].GetNames(GetType(Core.EntityObjects.CLS_GeneralConfigInfo.OriginImportSource))
+                Dim _aImportType() As String = [Enum].GetNames(GetType(Facturak.Entity.CLS_GeneralConfigInfo.OriginImportSource))
                 If _aImportType IsNot Nothing Then
                     If _aImportType.Length > 0 Then
                         For Each item As String In _aImportType

@@ -8,23 +8,23 @@ Namespace Forms
   Public Class GroupCreationForm
     Private GruposNombreId As Integer = 0
 
-    Private BorradosgMaestra As List(Of EntityObjects.CLS_gMaestraInfo)
-    Private m_GrupoComprobanteInfo As EntityObjects.CLS_GruposComprobantesInfo
-    Public Property GruposComprobantesInfo() As EntityObjects.CLS_GruposComprobantesInfo
+    Private BorradosgMaestra As List(Of Facturak.Entity.CLS_gMaestraInfo)
+    Private m_GrupoComprobanteInfo As Facturak.Entity.CLS_GruposComprobantesInfo
+    Public Property GruposComprobantesInfo() As Facturak.Entity.CLS_GruposComprobantesInfo
       Get
         Return m_GrupoComprobanteInfo
       End Get
-      Set(ByVal value As EntityObjects.CLS_GruposComprobantesInfo)
+      Set(ByVal value As Facturak.Entity.CLS_GruposComprobantesInfo)
         m_GrupoComprobanteInfo = value
       End Set
     End Property
 
-    Private m_gMaestraList As List(Of EntityObjects.CLS_gMaestraInfo)
-    Public Property gMaestraList() As List(Of EntityObjects.CLS_gMaestraInfo)
+    Private m_gMaestraList As List(Of Facturak.Entity.CLS_gMaestraInfo)
+    Public Property gMaestraList() As List(Of Facturak.Entity.CLS_gMaestraInfo)
       Get
         Return m_gMaestraList
       End Get
-      Set(ByVal value As List(Of EntityObjects.CLS_gMaestraInfo))
+      Set(ByVal value As List(Of Facturak.Entity.CLS_gMaestraInfo))
         m_gMaestraList = value
       End Set
     End Property
@@ -53,7 +53,7 @@ Namespace Forms
       Try
         FormNameBarStaticItem.Caption = Me.Name
         ' Created before the grid is loaded because the delete handler adds to it.
-        BorradosgMaestra = New List(Of EntityObjects.CLS_gMaestraInfo)
+        BorradosgMaestra = New List(Of Facturak.Entity.CLS_gMaestraInfo)
         LoadData()
         LoadNombres()
         PeriodoLabelControl.Text = "Grupos del Periodo:   Mes: " & MesProceso & " Anio: " & AnioProceso
@@ -84,7 +84,7 @@ Namespace Forms
         Dim LastDocumentId As Integer = BusinessBAL.GetLastAssignedDocumentNumber("gGruposNombre")
 
         Dim GruposNombresBAL As New Core.BusinessLayer.CLS_GruposNombresBAL
-        Dim GruposNombresInfo As New Core.EntityObjects.CLS_GruposNombresInfo
+        Dim GruposNombresInfo As New Facturak.Entity.CLS_GruposNombresInfo
         GruposNombresInfo = GruposNombresBAL.GetEntityObjects(LastDocumentId)
 
         If GruposNombresInfo IsNot Nothing Then
@@ -103,7 +103,7 @@ Namespace Forms
 
     Private Sub NombreTextEdit_EditValueChanged(sender As System.Object, e As System.EventArgs) Handles NombreTextEdit.EditValueChanged
       If NombreTextEdit.GetSelectedDataRow IsNot Nothing Then
-        Dim GruposNombresInfo As Core.EntityObjects.CLS_GruposNombresInfo
+        Dim GruposNombresInfo As Facturak.Entity.CLS_GruposNombresInfo
         GruposNombresInfo = NombreTextEdit.GetSelectedDataRow
         DescripcionMemoEdit.Text = GruposNombresInfo.Descripcion
       End If
@@ -111,7 +111,7 @@ Namespace Forms
 
     Private Sub DeleteRepositoryItemButtonEdit_ButtonClick(sender As System.Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles DeleteRepositoryItemButtonEdit.ButtonClick
       If Me.GridView1.GetFocusedRow IsNot Nothing Then
-        Dim gMaestra As EntityObjects.CLS_gMaestraInfo = Me.GridView1.GetFocusedRow
+        Dim gMaestra As Facturak.Entity.CLS_gMaestraInfo = Me.GridView1.GetFocusedRow
         BorradosgMaestra.Add(gMaestra)
         ' The removed row is kept in BorradosgMaestra so that Delete can remove it from the group
         ' after saving.
@@ -122,7 +122,7 @@ Namespace Forms
 
     Private Sub LoadNombres()
       Dim GruposNombres As New Core.BusinessLayer.CLS_GruposNombresBAL
-      Dim ListGruposNombres As List(Of Core.EntityObjects.CLS_GruposNombresInfo) = GruposNombres.GetEntityObjects(Me.MesProceso, Me.AnioProceso)
+      Dim ListGruposNombres As List(Of Facturak.Entity.CLS_GruposNombresInfo) = GruposNombres.GetEntityObjects(Me.MesProceso, Me.AnioProceso)
       Me.NombreTextEdit.Properties.DataSource = ListGruposNombres
     End Sub
 
@@ -139,8 +139,8 @@ Namespace Forms
       Try
         ' EditValue holds the chosen name's Id; with nothing chosen the selected row is Nothing.
         If Me.NombreTextEdit.GetSelectedDataRow IsNot Nothing AndAlso Me.NombreTextEdit.EditValue > 0 Then
-          Dim BGrupoComprobante As New Core.BusinessLayer.CLS_GruposComprobantesBAL
-          Dim CGrupoComprobantes As List(Of EntityObjects.CLS_GruposComprobantesInfo) = BGrupoComprobante.GetEntityObjectByGroupId(Me.NombreTextEdit.EditValue)
+          Dim BGrupoComprobante As New Facturak.Business.CLS_GruposComprobantesBAL
+          Dim CGrupoComprobantes As List(Of Facturak.Entity.CLS_GruposComprobantesInfo) = BGrupoComprobante.GetEntityObjectByGroupId(Me.NombreTextEdit.EditValue)
           ' The group's period is read from its first saved entry and compared only with the first
           ' invoice in the list, so the list is expected to hold a single month and year.
           If CGrupoComprobantes IsNot Nothing AndAlso (CGrupoComprobantes(0).Año <> Me.m_gMaestraList(0).Año OrElse CGrupoComprobantes(0).Mes <> Me.m_gMaestraList(0).Mes) Then
@@ -151,11 +151,11 @@ Namespace Forms
           If m_GrupoComprobanteInfo Is Nothing Then
             ' The grid's data source is m_gMaestraList, so rows removed with the delete button are
             ' not saved.
-            For Each gMaestra As Core.EntityObjects.CLS_gMaestraInfo In GridControl1.DataSource
+            For Each gMaestra As Facturak.Entity.CLS_gMaestraInfo In GridControl1.DataSource
               ' Invoices whose uuid is already in the group are skipped, so saving the same list
               ' twice adds no duplicates.
               If Not BGrupoComprobante.ExistInGroup(gMaestra.uuid, Me.NombreTextEdit.EditValue) Then
-                m_GrupoComprobanteInfo = New EntityObjects.CLS_GruposComprobantesInfo
+                m_GrupoComprobanteInfo = New Facturak.Entity.CLS_GruposComprobantesInfo
                 With m_GrupoComprobanteInfo
                   .GruposNombreId = Me.NombreTextEdit.EditValue
                   .gMaestraId = gMaestra.ID
@@ -187,8 +187,8 @@ Namespace Forms
 
     Private Sub Delete()
       If Me.BorradosgMaestra IsNot Nothing AndAlso Me.BorradosgMaestra.Count > 0 Then
-        Dim BGrupoComprobante As New Core.BusinessLayer.CLS_GruposComprobantesBAL
-        For Each gMaestra As EntityObjects.CLS_gMaestraInfo In Me.BorradosgMaestra
+        Dim BGrupoComprobante As New Facturak.Business.CLS_GruposComprobantesBAL
+        For Each gMaestra As Facturak.Entity.CLS_gMaestraInfo In Me.BorradosgMaestra
           BGrupoComprobante.Delete(gMaestra.ID, Me.NombreTextEdit.EditValue)
         Next
       End If

@@ -27,7 +27,7 @@ Partial Public Class GuardataImportForm
     End Sub
 
     Private Sub ExportExcelBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles ExportExcelBarButtonItem.ItemClick
-        CLS_Excel.ExportAndOpenExcelFile(Me.ImportGrid2Control1)
+        LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(Me.ImportGrid2Control1)
 
     End Sub
 
@@ -167,7 +167,7 @@ Partial Public Class GuardataImportForm
                                                 Dim ruta As String = String.Empty
                                                 ruta = Path.Combine(_path, PDF.FileName)
 
-                                                CLS_FileAccess.WriteFile(ruta, PDF.FileData)
+                                                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_FileAccess.WriteFile(ruta, PDF.FileData)
                                                 CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", oInfo.Serie, oInfo.Folio), "", 0, "Descarga OK", oInfo.Origen, "")
                                                 ' Only files actually written are counted, so the
                                                 ' closing message reports how many PDFs were saved,

@@ -116,7 +116,7 @@ Partial Class GuardataImportForm
         Me.LargeImageCollection = New DevExpress.Utils.ImageCollection(Me.components)
         Me.FolderBrowserDialog1 = New System.Windows.Forms.FolderBrowserDialog()
         Me.RibbonPageGroup3 = New DevExpress.XtraBars.Ribbon.RibbonPageGroup()
-        Me.SplashScreenManager1 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(GeneralWaitForm), True, True)
+        Me.SplashScreenManager1 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.LORVAVEX.MINETRA.WinForms.GeneralWaitForm), True, True)
         Me.RibbonPageCategory1 = New DevExpress.XtraBars.Ribbon.RibbonPageCategory()
         Me.OrigenLabelControl = New DevExpress.XtraEditors.LabelControl()
         Me.DescuentoGridColumn = New DevExpress.XtraGrid.Columns.GridColumn()

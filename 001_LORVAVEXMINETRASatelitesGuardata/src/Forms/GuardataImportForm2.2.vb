@@ -96,7 +96,7 @@ Partial Public Class GuardataImportForm2
 
             Try
 
-                Dim gMaestraInfo As New Core.EntityObjects.CLS_gMaestraInfo
+                Dim gMaestraInfo As New Facturak.Entity.CLS_gMaestraInfo
                 Dim GeneralConfigBAL As New Core.BusinessLayer.CLS_gMaestraBAL
                 Dim GeneralConfigDAL As New Core.DataLayer.CLS_gMaestraDAL
                 Dim CompaniaBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL
@@ -135,7 +135,7 @@ Partial Public Class GuardataImportForm2
 
                         Dim ErrorPath As String = ImportErrorPathButtonEdit.Text
                         Dim ProcessedPath As String = ImportProcesedPathButtonEdit.Text
-                        Dim IoBitacoraInfo As Core.EntityObjects.CLS_BitacoraInfo = Nothing
+                        Dim IoBitacoraInfo As Facturak.Entity.CLS_BitacoraInfo = Nothing
                         ' A single file is imported, so its position is always 1.
                         Dim iColumn As Integer = 1
                         Dim ComprobanteRow As DataRow
@@ -213,7 +213,7 @@ Partial Public Class GuardataImportForm2
                 If CType(ValidatedFilesGridControl.DataSource, DataTable).Rows.Count > 0 Then
                     Dim ErrorPath As String = ImportErrorPathButtonEdit.Text
                     Dim ProcessedPath As String = ImportProcesedPathButtonEdit.Text
-                    Dim IoBitacoraInfo As New Core.EntityObjects.CLS_BitacoraInfo
+                    Dim IoBitacoraInfo As New Facturak.Entity.CLS_BitacoraInfo
 
                     SplashScreenManager2.ShowWaitForm()
                     SplashScreenManager2.SetWaitFormCaption("Importando al sistema.")
@@ -427,8 +427,8 @@ Partial Public Class GuardataImportForm2
     ''' BitacoraInfo is ByRef so GetXmlFileInfo can return the log entry to the caller. ImportXML
     ''' passes Nothing and hands on whatever comes back.
     ''' </summary>
-    Public Function ImportDocument(ByVal GeneralConfigInfo As Core.EntityObjects.CLS_GeneralConfigInfo, ByVal FilePath As String, ByVal ErrorPath As String,
-                                   ByRef BitacoraInfo As Core.EntityObjects.CLS_BitacoraInfo) As DataRow
+    Public Function ImportDocument(ByVal GeneralConfigInfo As Facturak.Entity.CLS_GeneralConfigInfo, ByVal FilePath As String, ByVal ErrorPath As String,
+                                   ByRef BitacoraInfo As Facturak.Entity.CLS_BitacoraInfo) As DataRow
 
         Dim ComprobanteRow As DataRow
         Dim IoXMLBAL As New Core.BusinessLayer.CLS_IoXMLBAL

@@ -240,7 +240,7 @@ Partial Public Class GuardataImportForm2
         Dim ReceptorConexion As String = ""
 
         Dim listadoRFC = New CLS_ComConBAL()
-        Dim listado As New List(Of Core.EntityObjects.CLS_CompConInfo)
+        Dim listado As New List(Of Facturak.Entity.CLS_CompConInfo)
 
         Try
             listado = listadoRFC.GetEntityObjects

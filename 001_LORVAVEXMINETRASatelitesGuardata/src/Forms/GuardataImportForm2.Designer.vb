@@ -52,7 +52,7 @@ Partial Class GuardataImportForm2
         Me.SearchBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
         Me.PreviewBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
         Me.ExcelBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
-        Me.SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(GeneralWaitForm), True, True)
+        Me.SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.LORVAVEX.MINETRA.WinForms.GeneralWaitForm), True, True)
         Me.LargeImageCollection = New DevExpress.Utils.ImageCollection(Me.components)
         Me.LayoutControl1 = New DevExpress.XtraLayout.LayoutControl()
         Me.ChkEValidaEstatusSAT = New DevExpress.XtraEditors.CheckEdit()

@@ -324,7 +324,7 @@ Public Class ImportInvoicesForm
         Dim DataRow() As DataRow = Nothing
 
         Dim TxtBAL As New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ImportTxtFileBAL
-        Dim gMaestraLst As List(Of LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo) = New List(Of LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo)
+        Dim gMaestraLst As List(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo) = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo)
         gMaestraLst = TxtBAL.ImportTxtFile(FilePath, ProcessedPath, ErrorPath)
 
         'Mostramos quien será importado

@@ -48,7 +48,7 @@ Partial Class InvoiceImportForm
         Me.SearchBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
         Me.PreviewBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
         Me.ExcelBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
-        Me.SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.LORVAVEX.MINETRA.Satelites.Guardata.Forms.GeneralWaitForm), True, True)
+        Me.SplashScreenManager2 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.LORVAVEX.MINETRA.WinForms.GeneralWaitForm), True, True)
         Me.LargeImageCollection = New DevExpress.Utils.ImageCollection(Me.components)
         Me.LayoutControl1 = New DevExpress.XtraLayout.LayoutControl()
         Me.SucursalLookUpEdit = New DevExpress.XtraEditors.LookUpEdit()

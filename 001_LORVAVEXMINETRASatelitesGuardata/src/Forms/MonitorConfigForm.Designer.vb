@@ -71,7 +71,7 @@ Namespace Forms
             Me.LayoutControlItem9 = New DevExpress.XtraLayout.LayoutControlItem()
             Me.LayoutControlItem11 = New DevExpress.XtraLayout.LayoutControlItem()
             Me.LayoutControlItem12 = New DevExpress.XtraLayout.LayoutControlItem()
-            Me.MessageSplashScreenManager = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.GeneralWaitForm), True, True)
+            Me.MessageSplashScreenManager = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.LORVAVEX.MINETRA.WinForms.GeneralWaitForm), True, True)
             CType(Me.RibbonControl, System.ComponentModel.ISupportInitialize).BeginInit()
             CType(Me.ClientPanel, System.ComponentModel.ISupportInitialize).BeginInit()
             Me.ClientPanel.SuspendLayout()

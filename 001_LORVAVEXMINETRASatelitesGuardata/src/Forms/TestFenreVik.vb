@@ -1,7 +1,7 @@
 Imports Bus = LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
-Imports Ent = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports Ent = LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports DevExpress.XtraEditors
-Imports MinetraGlobal = LORVAVEX.EVRERA.GLOBAL.CONFIG
+Imports MinetraGlobal = LORVAVEX.EVRERA.GLOBAL
 Imports LORVAVEX.MINETRA.WinForms.Common
 Imports DevExpress.XtraSplashScreen
 Imports LORVAVEX.MINETRA.WinForms
@@ -169,7 +169,7 @@ Public Class TestFenreVik
 
                         cnStr_Ebook = dbBAL.GetConnectionString(dbInfo)
                     Else
-                        cnStr_Ebook = MinetraGlobal.CONN_STRING_BOOK
+                        cnStr_Ebook = MinetraGlobal.CONFIG.CONN_STRING_BOOK
                     End If
 
                     Dim oBookInfo As New eBook.BusinessLayer.CLS_Book

@@ -9,7 +9,7 @@ Namespace Forms
 ''' Agrupacion at a time.
 ''' </summary>
 Public Class UnpostedVouchersForm
-    Private m_gMaestraList As List(Of Guardata.Core.EntityObjects.CLS_gMaestraInfo)
+    Private m_gMaestraList As List(Of Facturak.Entity.CLS_gMaestraInfo)
     Friend WithEvents TempGridCheckMarksSelection As MINETRA.WinForms.Common.GridCheckMarksSelection
 
     Private Sub UnpostedVouchersForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -126,7 +126,7 @@ Public Class UnpostedVouchersForm
 
                                 ' The grid's DataSource is the same list as m_gMaestraList (set in
                                 ' LoadLada), so this flag shows on the grid rows of this group.
-                                For Each Item2 In TryCast(ImportGrid2Control1.DataSource, List(Of Core.EntityObjects.CLS_gMaestraInfo)).FindAll(Function(t) t.AgrupacionId = IdConfiguracion)
+                                For Each Item2 In TryCast(ImportGrid2Control1.DataSource, List(Of Facturak.Entity.CLS_gMaestraInfo)).FindAll(Function(t) t.AgrupacionId = IdConfiguracion)
                                     Item2.CanceladoContabilizado = True
                                 Next
 
@@ -149,7 +149,7 @@ Public Class UnpostedVouchersForm
             Me.Cursor = Cursors.WaitCursor
             ' The selection helper is created on first activation; LoadLada needs it to exist.
             TempGridCheckMarksSelection.ClearSelection()
-            Dim ItemList As New List(Of Core.EntityObjects.CLS_gMaestraInfo)
+            Dim ItemList As New List(Of Facturak.Entity.CLS_gMaestraInfo)
 
             Dim grupoComprobante As String = String.Empty
             Dim agrupacionesBAL = New Core.BusinessLayer.CLS_AgrupacionesBAL

@@ -51,7 +51,7 @@ Public Class VoucherGroupsForm
                 Throw New Exception("Debe estblecer un mes")
             End If
 
-            Dim oBalBusiness As New Core.BusinessLayer.CLS_GruposComprobantesBAL
+            Dim oBalBusiness As New Facturak.Business.CLS_GruposComprobantesBAL
             ' The month goes to the query as its Spanish name, not its number, and the year as an
             ' integer.
             Me.GridControl1.DataSource = oBalBusiness.GetGruposInfoDt(MonthComboBoxEdit.SelectedItem, CInt(AnioSpinEdit.EditValue))
@@ -268,7 +268,7 @@ Public Class VoucherGroupsForm
                 MessageBox.Show("Ninguna factura seleccionada", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
-            Dim _balGrupo As New Core.BusinessLayer.CLS_GruposComprobantesBAL
+            Dim _balGrupo As New Facturak.Business.CLS_GruposComprobantesBAL
 
             ' Each checked row is removed from its own group. The loop stops at the first failure,
             ' and the rows already removed stay removed.

@@ -9,16 +9,16 @@ Public Class XmlViewForm
     Inherits WinForms.eBookGeneralRibbonForm
 
 #Region " Propiedades privadas "
-    Dim m_gMaestraInfo As Core.EntityObjects.CLS_gMaestraInfo
+    Dim m_gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo
 
 #End Region
 
 #Region " Propiedades "
-    Public Property gMaestraInfo() As Core.EntityObjects.CLS_gMaestraInfo
+    Public Property gMaestraInfo() As Facturak.Entity.CLS_gMaestraInfo
         Get
             Return Me.m_gMaestraInfo
         End Get
-        Set(ByVal value As Core.EntityObjects.CLS_gMaestraInfo)
+        Set(ByVal value As Facturak.Entity.CLS_gMaestraInfo)
             Me.m_gMaestraInfo = value
         End Set
     End Property

@@ -67,7 +67,7 @@ Partial Public Class frmProgressBar
     ''' </summary>
     Private Sub Importar()
         Dim oDataLayer = New Core.BusinessLayer.CLS_gConf_ImportVirtualBAL
-        Dim Info = New Core.EntityObjects.CLS_gConf_ImportVirtualInfo
+        Dim Info = New Facturak.Entity.CLS_gConf_ImportVirtualInfo
         If bEnableEvents Then
             bEnableEvents = False
             setLblMensajeOrg("Obteniendo la configuración...")

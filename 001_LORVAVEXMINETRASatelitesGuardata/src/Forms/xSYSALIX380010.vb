@@ -1,15 +1,15 @@
 Namespace Forms
 Public Class xSYSALIX380010
 
-    Dim m_List_dbConf As New List(Of Core.EntityObjects.CLS_Conf_Import_SPInfo)
+    Dim m_List_dbConf As New List(Of Facturak.Entity.CLS_Conf_Import_SPInfo)
     Public m_MultiEmpresa As Integer = 0
     Public m_Test As Integer = 0
 
-    Public Property List_dbConf As List(Of Core.EntityObjects.CLS_Conf_Import_SPInfo)
+    Public Property List_dbConf As List(Of Facturak.Entity.CLS_Conf_Import_SPInfo)
         Get
             Return m_List_dbConf
         End Get
-        Set(value As List(Of Core.EntityObjects.CLS_Conf_Import_SPInfo))
+        Set(value As List(Of Facturak.Entity.CLS_Conf_Import_SPInfo))
             m_List_dbConf = value
         End Set
     End Property
@@ -47,7 +47,7 @@ Public Class xSYSALIX380010
     Private Sub SimpleButtonImportar_Click(sender As System.Object, e As System.EventArgs) Handles SimpleButtonImportar.Click
 
         Dim BussinesLayer As New Core.BusinessLayer.CLS_gConf_ImportVirtualBAL
-        Dim EntityObject As New Core.EntityObjects.CLS_gConf_ImportVirtualInfo
+        Dim EntityObject As New Facturak.Entity.CLS_gConf_ImportVirtualInfo
         Dim BussinesMaestraLayer As New Core.BusinessLayer.CLS_gMaestraBAL
 
         Dim Fecha_Inicial As String

@@ -277,11 +277,11 @@ Public Class xSYSALIX460010
     ''' </summary>
     Private Sub ReadControls()
         Try
-            Dim Config As Core.EntityObjects.CLS_ExternalTable_InfoServerConfig = Nothing
+            Dim Config As Facturak.EntityObjects.CLS_ExternalTable_InfoServerConfig = Nothing
             ServerConfig = New Core.EntityObjects.CLS_ExternalTable_Info()
             ServerConfig = ServerConfig.LoadOrSaveFromFile(FileConfigName)
             If ServerConfig Is Nothing OrElse ServerConfig.ServerConfig.Count <= 0 Then
-                Config = New Core.EntityObjects.CLS_ExternalTable_InfoServerConfig
+                Config = New Facturak.EntityObjects.CLS_ExternalTable_InfoServerConfig
                 ServerConfig.ServerConfig.Add(Config)
             Else
                 Config = ServerConfig.ServerConfig(0)
@@ -299,18 +299,18 @@ Public Class xSYSALIX460010
                 ServerConfig.BindingFields.Clear()
             End If
 
-            Dim FieldList = New Core.EntityObjects.CLS_ExternalTable_InfoBindingFields
+            Dim FieldList = New Facturak.EntityObjects.CLS_ExternalTable_InfoBindingFields
             ' ConfigId 1 and ConfigKey 1 are the pair FillControls searches for. If these values
             ' change, saved mappings no longer reload into the grid.
             FieldList.ConfigId = 1
             FieldList.ConfigKey = 1
-            FieldList.Field = New List(Of Core.EntityObjects.CLS_ExternalTable_InfoBindingFieldsField)
+            FieldList.Field = New List(Of Facturak.EntityObjects.CLS_ExternalTable_InfoBindingFieldsField)
 
             ' Reads each row by position: column 0 is the fixed field name and column 1 the
             ' external column. This is the order used by ColumnsReset and FillControls. The grid's
             ' DataSource must be a DataTable here.
             For Each fRow As DataRow In TryCast(FieldNameGridControl.DataSource, DataTable).Rows
-                Dim newField = New Core.EntityObjects.CLS_ExternalTable_InfoBindingFieldsField
+                Dim newField = New Facturak.EntityObjects.CLS_ExternalTable_InfoBindingFieldsField
                 newField.FieldName = fRow(0)
                 newField.BindingFieldName = fRow(1)
                 FieldList.Field.Add(newField)
@@ -324,7 +324,7 @@ Public Class xSYSALIX460010
     ''' <summary>
     ''' Returns the first server entry, or Nothing when the file holds none.
     ''' </summary>
-    Public Shared Function LoadConfig() As Core.EntityObjects.CLS_ExternalTable_InfoServerConfig
+    Public Shared Function LoadConfig() As Facturak.EntityObjects.CLS_ExternalTable_InfoServerConfig
         Try
             Dim NewConfig As New Core.EntityObjects.CLS_ExternalTable_Info()
             NewConfig = NewConfig.LoadOrSaveFromFile(FileConfigName)
@@ -341,7 +341,7 @@ Public Class xSYSALIX460010
     ''' Returns the first binding set, not a lookup by ConfigId/ConfigKey. For files written by
     ''' ReadControls there is only one set, so the two agree.
     ''' </summary>
-    Public Shared Function LoadFieldsConfig() As List(Of Core.EntityObjects.CLS_ExternalTable_InfoBindingFieldsField)
+    Public Shared Function LoadFieldsConfig() As List(Of Facturak.EntityObjects.CLS_ExternalTable_InfoBindingFieldsField)
         Try
             Dim NewConfig As New Core.EntityObjects.CLS_ExternalTable_Info()
             NewConfig = NewConfig.LoadOrSaveFromFile(FileConfigName)

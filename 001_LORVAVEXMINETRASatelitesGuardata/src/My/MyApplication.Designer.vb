@@ -17,7 +17,7 @@ Namespace My
         
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.LORVAVEX.MINETRA.Satelites.Guardata.My.Forms.xGDM100010
+            Me.MainForm = Global.LORVAVEX.MINETRA.Satelites.Guardata.My.Forms.RibbonMainForm
         End Sub
     End Class
 End Namespace

@@ -10,7 +10,7 @@ Namespace My
         Private Sub MyApplication_Startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
             Try
                 'Creo mi objeto global
-                Dim cfgDEF As New LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_ConfiguracionInfo
+                Dim cfgDEF As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ConfiguracionInfo
 
                 cfgDEF.ModuleName = "Guardata"
                 ' StartupPath has no trailing backslash, so "C:\App" becomes "C:\App\" and the

@@ -99,6 +99,10 @@ Namespace ServiceReference1_LANTERO
         Inherits Global.System.ServiceModel.ClientBase(Of Global.LORVAVEX.MINETRA.Satelites.Guardata.ServiceReference1_LANTERO.SI_ListaXML_OB)
         Implements Global.LORVAVEX.MINETRA.Satelites.Guardata.ServiceReference1_LANTERO.SI_ListaXML_OB
         
+        Public Sub New(ByVal binding As Global.System.ServiceModel.Channels.Binding, ByVal remoteAddress As Global.System.ServiceModel.EndpointAddress)
+            MyBase.New(binding, remoteAddress)
+        End Sub
+        
         ''' <summary>
         ''' This explicit implementation only forwards to the channel, and the public overload below
         ''' calls it.

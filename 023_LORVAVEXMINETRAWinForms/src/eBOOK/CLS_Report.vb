@@ -15,9 +15,10 @@ Namespace eBOOK
 
         ''' <summary>
         ''' Runs the report with the answers given, in the order of its questions, asking for the
-        ''' ones missing, and shows its rows. Returns the report's id, or 0 when the user cancels.
+        ''' ones missing, and shows its rows (in the Crystal format attached under FileAttachId when
+        ''' one is given). Returns the report's id, or 0 when the user cancels.
         ''' </summary>
-        Public Function PerformReport(ByVal ReportId As Integer, ByVal Parameters As ArrayList, ByVal SessionId As Integer) As Integer
+        Public Function PerformReport(ByVal ReportId As Integer, ByVal Parameters As ArrayList, Optional ByVal SessionId As Integer = 0, Optional ByVal FileAttachId As Integer = 0) As Integer
             Dim reports As New CLS_ReportBAL()
             If Not String.IsNullOrEmpty(connectionString) Then reports.ConnectionString = connectionString
             Dim report As CLS_ReportInfo = reports.GetReport(ReportId)
@@ -32,6 +33,18 @@ Namespace eBOOK
                 rows = reports.GetReportTableFromStoredProcedure(report, answers)
             Else
                 rows = reports.GetReportTable(report.SQLStatement, answers)
+            End If
+
+            If FileAttachId > 0 Then
+                Dim files As New CLS_FileAttach()
+                If Not String.IsNullOrEmpty(connectionString) Then files.ConnectionString = connectionString
+                Dim format As String = files.DownloadFileData(files.GetFileAttach(FileAttachId, True), IO.Path.GetTempPath())
+                Dim source As New DataSet()
+                source.Tables.Add(rows)
+                Using viewer As New Forms.xEBR170010 With {.RPTPath = format, .ReportSource = source}
+                    viewer.ShowDialog()
+                End Using
+                Return report.Id
             End If
 
             Using viewer As New Form()

@@ -77,7 +77,7 @@ Public Class CTRL_LoadingSplash
 
 #Region "Métodos Públicos"
 
-    Public Sub Show(ByVal Caption As String, ByVal Description As String)
+    Public Overloads Sub Show(ByVal Caption As String, ByVal Description As String)
         SetCaption(Caption)
         SetDescription(Description)
 
@@ -190,6 +190,17 @@ Public Class CTRL_LoadingSplash
         MarqueeProgressBar
         ''' <summary>The loading image on a panel, as the satellites name it.</summary>
         Panel = LoadingImage
+        ''' <summary>The loading styles Guardata names: its progress bar, else the loading image.</summary>
+        eProgress = ProgressBar
+        Regular = LoadingImage
+        Square = LoadingImage
+        Spring = LoadingImage
+        SpinerPolygon = LoadingImage
+        eVertical = LoadingImage
+        eCircleColors = LoadingImage
+        eChargingOneTask = LoadingImage
+        GetView = LoadingImage
+        TypeCube = LoadingImage
     End Enum
 #End Region
 

@@ -12,5 +12,6 @@ namespace DevExpress.XtraCharts
         public DevExpress.Utils.DefaultBoolean LabelsVisibility { get; set; }
         public string CrosshairLabelPattern { get; set; }
         public ScaleType ArgumentScaleType { get; set; }
+        public void ChangeView(ViewType viewType) { View = viewType == ViewType.Line ? new LineSeriesView() : new SeriesViewBase(); }
     }
 }

@@ -332,7 +332,7 @@ Partial Public Class DiotReportForm
             ' The template is written out from the embedded resource when it is not on disk. It is
             ' deleted again after saving.
             If Not File.Exists(TemplatePath) Then
-                CLS_FileAccess.WriteFile(TemplatePath, My.Resources.TemplateDIOT)
+                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_FileAccess.WriteFile(TemplatePath, My.Resources.TemplateDIOT)
             End If
 
             Dim nWb As IWorkbook = Factory.GetWorkbook(TemplatePath)
@@ -352,7 +352,7 @@ Partial Public Class DiotReportForm
 
             ' The workbook is opened before FINISHED is fired.
             If OpenFile = True Then
-                CLS_Excel.OpenExcelFile(FilePath)
+                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.OpenExcelFile(FilePath)
             End If
 
             Callback.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "FINISHED", .MssgGral = "Archivo guardado correctamente"})

@@ -142,7 +142,7 @@ Namespace Forms.DIOT
                     Dim uuid As String = FacturasGridView.GetRowCellValue(Fila(0), "UUID").ToString
                     If Not String.IsNullOrEmpty(uuid.Trim) Then
                         Using form As New XmlViewForm
-                            Dim gmaestra As New Core.EntityObjects.CLS_gMaestraInfo
+                            Dim gmaestra As New Facturak.Entity.CLS_gMaestraInfo
                             Dim gMaestraBAL As New Core.BusinessLayer.CLS_gMaestraBAL
                             ' The configured origin picks where the XML comes from. A match with
                             ' defaultOrigin reads it through gMaestraBAL, and any other value

@@ -52,7 +52,7 @@ Namespace Forms.DIOT
                 ' deleted after each save, so every export starts from the resource copy. If the
                 ' export fails before the deletion, the file left on disk is reused next time.
                 If Not System.IO.File.Exists(TemplateFilePath) Then
-                    CLS_FileAccess.WriteFile(TemplateFilePath, My.Resources.TemplateDIOT)
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_FileAccess.WriteFile(TemplateFilePath, My.Resources.TemplateDIOT)
                 End If
 
                 Dim wktemplate = Factory.GetWorkbook(TemplateFilePath)
@@ -72,7 +72,7 @@ Namespace Forms.DIOT
 
                 'Open Excel File
                 If (OpenFile = True) Then
-                    CLS_Excel.OpenExcelFile(FilePath)
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.OpenExcelFile(FilePath)
                 End If
 
                 Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "FINISHED",

@@ -37,7 +37,7 @@ Namespace eBook.BusinessLayer
         ''' <param name="IncludeFileData"></param>
         ''' <returns>CLS_FileAttachInfo object or nothing</returns>
         ''' <remarks></remarks>
-        Public Function GetFileAttach(ProgramSec As String, SectionId As Integer, IncludeFileData As Boolean) As CLS_FileAttachInfo
+        Public Function GetFileAttach(ProgramSec As String, SectionId As Integer, Optional IncludeFileData As Boolean = False) As CLS_FileAttachInfo
             Return _clsFile.GetFileAttach(ProgramSec, SectionId, IncludeFileData)
         End Function
         ''' <summary>

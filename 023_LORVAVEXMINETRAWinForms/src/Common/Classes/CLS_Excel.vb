@@ -21,6 +21,18 @@ Namespace Common.Classes
         End Function
 
         ''' <summary>
+        ''' Writes the cells the pivot grid shows to an Excel file the user names, and opens it; returns
+        ''' the file's name, or an empty string when the user cancels.
+        ''' </summary>
+        Public Shared Function ExportAndOpenExcelFile(ByVal Grid As DevExpress.XtraPivotGrid.PivotGridControl) As String
+            Dim fileName As String = AskForExcelFileNameToSave()
+            If String.IsNullOrEmpty(fileName) Then Return fileName
+            Grid.ExportToXlsx(fileName)
+            OpenExcelFile(fileName)
+            Return fileName
+        End Function
+
+        ''' <summary>
         ''' The .xlsx file the user names, or an empty string when the user cancels.
         ''' </summary>
         Public Shared Function AskForExcelFileNameToSave() As String

@@ -28,6 +28,20 @@ Namespace Common.Classes
             Return New String() {}
         End Function
 
+        ''' <summary>
+        ''' The file the user names to save, proposed as FileName; an empty string when the user cancels.
+        ''' </summary>
+        Public Shared Function PerformSaveFileDialog(ByVal Title As String, ByVal Filter As String, ByVal DefaultExt As String, ByVal FileName As String) As String
+            Using dialog As New SaveFileDialog()
+                dialog.Title = Title
+                If Not String.IsNullOrEmpty(Filter) Then dialog.Filter = Filter
+                If Not String.IsNullOrEmpty(DefaultExt) Then dialog.DefaultExt = DefaultExt.TrimStart("."c)
+                dialog.FileName = FileName
+                If dialog.ShowDialog() = DialogResult.OK Then Return dialog.FileName
+            End Using
+            Return String.Empty
+        End Function
+
     End Class
 
 End Namespace
