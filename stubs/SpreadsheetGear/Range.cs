@@ -38,13 +38,18 @@ namespace SpreadsheetGear
         public void CopyFromDataTable(DataTable dataTable, Data.SetDataFlags flags)
         {
             bool allText = (flags & Data.SetDataFlags.AllText) != 0;
-            for (int c = 0; c < dataTable.Columns.Count; c++)
-                sheet.Set(top, left + c, dataTable.Columns[c].ColumnName);
+            int first = top;
+            if ((flags & Data.SetDataFlags.NoColumnHeaders) == 0)
+            {
+                for (int c = 0; c < dataTable.Columns.Count; c++)
+                    sheet.Set(top, left + c, dataTable.Columns[c].ColumnName);
+                first++;
+            }
             for (int r = 0; r < dataTable.Rows.Count; r++)
                 for (int c = 0; c < dataTable.Columns.Count; c++)
                 {
                     var value = dataTable.Rows[r][c];
-                    sheet.Set(top + r + 1, left + c, value == DBNull.Value ? null : allText ? Convert.ToString(value) : value);
+                    sheet.Set(first + r, left + c, value == DBNull.Value ? null : allText ? Convert.ToString(value) : value);
                 }
         }
 

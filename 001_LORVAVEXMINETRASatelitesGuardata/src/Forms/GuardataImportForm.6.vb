@@ -166,7 +166,7 @@ Partial Public Class GuardataImportForm
 
                     If Not (m_gMaestraInfo Is Nothing) Then
 
-                        Dim sessVars = New CLS_SESS_VARS(CStr(SessionId))
+                        Dim sessVars = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS(CStr(SessionId))
                         sessVars.ConnectionString = stringConexionSINF
                         sessVars.putVar("ID_FIELD", CStr(m_gMaestraInfo.ID))
                         sessVars.putVar("RFCEmisor_FIELD", m_gMaestraInfo.RFCEmisor)

@@ -149,13 +149,13 @@ Public Class TestFenreVik
                     ' license project of each entry's Id_Proyecto. Otherwise the single global
                     ' book connection is used.
                     If MultiEmpresa <> 0 Then
-                        Dim ChkLicBAL As New Chk_Net.BusinessLayer.CLS_LicenseServiceProxy
+                        Dim ChkLicBAL As New CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy
 
                         ' The project lookup below goes through the license service, so the
                         ' service is activated first.
                         ChkLicBAL.LicenseServiceActive()
 
-                        Dim ChkProjInfo As New CHK_NET.EntityObjects.CLS_ProjectInfo
+                        Dim ChkProjInfo As New CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo
 
                         ChkProjInfo = ChkLicBAL.GetProject(dbConf.Id_Proyecto)
 

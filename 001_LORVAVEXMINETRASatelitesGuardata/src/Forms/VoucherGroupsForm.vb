@@ -205,7 +205,7 @@ Public Class VoucherGroupsForm
                         End If
                     Next
                     p_value.Add(sDocs)
-                    Dim oCust_BussReport As New CoreFoundation.eBook.WinForms.CLS_Report
+                    Dim oCust_BussReport As New LORVAVEX.MINETRA.WinForms.eBook.CLS_Report
                     ' With an attached GuardataRPT file, its Id is passed so the report uses that
                     ' layout; otherwise the default form of PerformReport runs.
                     If Not oFileAttachInfo Is Nothing AndAlso oFileAttachInfo.Id > 0 Then

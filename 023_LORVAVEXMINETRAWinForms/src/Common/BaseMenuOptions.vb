@@ -22,12 +22,15 @@ Namespace Common
         Public Property OptionKeys As String = String.Empty
 
         ''' <summary>
-        ''' The option's parameters, in the order they were given.
+        ''' The option's parameters, in the order they were given; a caller may hand in its own list.
         ''' </summary>
-        Public ReadOnly Property ParameterList As List(Of String)
+        Public Property ParameterList As List(Of String)
             Get
                 Return m_ParameterList
             End Get
+            Set(ByVal value As List(Of String))
+                m_ParameterList = value
+            End Set
         End Property
 
         ''' <summary>

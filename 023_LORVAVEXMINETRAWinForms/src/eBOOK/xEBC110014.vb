@@ -18,6 +18,12 @@ Namespace eBOOK
 
         Public Property DocumentNumber As Integer
 
+        ''' <summary>
+        ''' The book engine's button that deletes the document shown; this window lists documents
+        ''' read-only and deletes none.
+        ''' </summary>
+        Public ReadOnly Property DeleteDocumentBarButtonItem As New DevExpress.XtraBars.BarButtonItem
+
         Public Sub New()
             DocumentsGrid = New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False, .Name = "DocumentsGrid"}
             ClientSize = New Size(800, 500)

@@ -173,6 +173,33 @@ Namespace Classes
         End Function
 #End Region
 
+#Region "Alta en otro proyecto"
+        ''' <summary>
+        ''' Adds this user (initials, name, login, encoded password, position, e-mail) to the Pass
+        ''' database of ConnectionString and returns its new Id.
+        ''' </summary>
+        Public Function Insert2User(ByVal ConnectionString As String) As Integer
+            Return CopyUser("INSERT INTO dbTABPASS (INICPW, NOMBREPW, LOGIN, PASET, PUESTO, EMAIL) VALUES (@INICPW, @NOMBREPW, @LOGIN, @PASET, @PUESTO, @EMAIL)", ConnectionString)
+        End Function
+
+        ''' <summary>
+        ''' Writes this user over the one with its initials in the Pass database of ConnectionString
+        ''' and returns that user's Id.
+        ''' </summary>
+        Public Function Update2User(ByVal ConnectionString As String) As Integer
+            Return CopyUser("UPDATE dbTABPASS SET NOMBREPW = @NOMBREPW, LOGIN = @LOGIN, PASET = @PASET, PUESTO = @PUESTO, EMAIL = @EMAIL WHERE INICPW = @INICPW", ConnectionString)
+        End Function
+
+        Private Function CopyUser(ByVal Statement As String, ByVal ConnectionString As String) As Integer
+            Dim Parameters As New Hashtable From {
+                {"@INICPW", Iniciales}, {"@NOMBREPW", Nombre}, {"@LOGIN", Login},
+                {"@PASET", Funciones.Codifica_(If(Password, String.Empty))}, {"@PUESTO", Puesto}, {"@EMAIL", If(m_EMAIL, String.Empty)}}
+            SqlHelper.ExecuteDatatable(Statement, Parameters, ConnectionString, 30)
+            Dim Table As DataTable = SqlHelper.ExecuteDatatable("SELECT ID FROM dbTABPASS WHERE INICPW = @INICPW", Parameters, ConnectionString, 30)
+            Return CInt(Table.Rows(0)("ID"))
+        End Function
+#End Region
+
 #Region "Lectura"
         ''' <summary>
         ''' Users are read from the central (Minetra) database when the corporate configuration

@@ -55,6 +55,7 @@ namespace DevExpress.XtraEditors
         }
 
         public void SelectAll() { if (box != null) box.SelectAll(); }
+        public void Select(int start, int length) { if (box != null) box.Select(start, length); }
 
         public int SelectionStart { get { return box == null ? 0 : box.SelectionStart; } set { if (box != null) box.SelectionStart = value; } }
 

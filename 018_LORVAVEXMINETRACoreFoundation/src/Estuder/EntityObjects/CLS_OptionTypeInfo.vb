@@ -30,6 +30,8 @@ Public Class CLS_OptionTypeInfo
         EElement
         ''' <summary>A process of the programs.</summary>
         Process
+        ''' <summary>A report of the books, as Guardata names it.</summary>
+        ReporteLibreria = Reporte
     End Enum
 
 

@@ -14,9 +14,11 @@ Namespace eBOOK.DataLayer
         Public Sub New()
         End Sub
 
-        ''' <summary>Loads the variable; when the session has no such variable Session_Id stays 0.</summary>
-        Public Sub New(ByVal SessionId As Integer, ByVal VarName As String)
-            Dim Row As DataTable = GetTable(Connection, String.Format("SELECT * FROM [{0}] WHERE {1}", TableName, Variable), SessionId, VarName)
+        ''' <summary>Loads the variable, from the database of ConnectionString when one is given; when
+        ''' the session has no such variable Session_Id stays 0.</summary>
+        Public Sub New(ByVal SessionId As Integer, ByVal VarName As String, Optional ByVal ConnectionString As String = Nothing)
+            If Not String.IsNullOrEmpty(ConnectionString) Then Me.ConnectionString = ConnectionString
+            Dim Row As DataTable = GetTable(Me.ConnectionString, String.Format("SELECT * FROM [{0}] WHERE {1}", TableName, Variable), SessionId, VarName)
             If Row.Rows.Count > 0 Then Fill(Me, Row.Rows(0))
         End Sub
 
@@ -26,13 +28,15 @@ Namespace eBOOK.DataLayer
             End Get
         End Property
 
+        Private ConnectionString As String = Connection
+
         Public Function Insert() As Integer
-            Det_Id = InsertEntity(Connection, TableName, Me, "Det_Id")
+            Det_Id = InsertEntity(ConnectionString, TableName, Me, "Det_Id")
             Return Det_Id
         End Function
 
         Public Function Update() As Integer
-            Return Execute(Connection, String.Format("UPDATE [{0}] SET [Var_Value] = @p2 WHERE {1}", TableName, Variable), Session_Id, Var_Name, Var_Value)
+            Return Execute(ConnectionString, String.Format("UPDATE [{0}] SET [Var_Value] = @p2 WHERE {1}", TableName, Variable), Session_Id, Var_Name, Var_Value)
         End Function
 
         ''' <summary>Removes every variable of the session.</summary>

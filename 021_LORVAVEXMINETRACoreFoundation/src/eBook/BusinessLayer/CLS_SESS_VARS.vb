@@ -8,6 +8,9 @@ Namespace eBook.BusinessLayer
 
         Private sessvar_id As String
 
+        ''' <summary>The database of the session's variables; the project's when empty.</summary>
+        Public Property ConnectionString As String
+
         Public Sub New()
 
 
@@ -82,7 +85,7 @@ Namespace eBook.BusinessLayer
 
 
             Try
-                Dim v = New CLS_SESSVARS_DET(CInt(sessvar_id), varName)
+                Dim v = New CLS_SESSVARS_DET(CInt(sessvar_id), varName, ConnectionString)
                 ' A positive Session_Id means a row was loaded. Otherwise found is False and an
                 ' empty string is returned.
                 If v.Session_Id > 0 Then
@@ -107,7 +110,7 @@ Namespace eBook.BusinessLayer
             Dim result As Boolean
 
             Try
-                Dim v = New CLS_SESSVARS_DET(CInt(sessvar_id), varName)
+                Dim v = New CLS_SESSVARS_DET(CInt(sessvar_id), varName, ConnectionString)
                 v.Var_Name = varName
                 v.Var_Value = varValue
                 ' This is an upsert: an existing row is updated, and a new one gets the session id

@@ -54,6 +54,8 @@ namespace DevExpress.XtraBars.Ribbon
         public BarItemImageOptions ApplicationButtonImageOptions { get; } = new BarItemImageOptions();
         public object ApplicationButtonDropDownControl { get; set; }
         public int MaxItemId { get; set; }
+        public RibbonPageCategoryAlignment PageCategoryAlignment { get; set; }
+        public RibbonControlStyle RibbonStyle { get; set; }
         public object Images { get; set; }
         public object LargeImages { get; set; }
         public RibbonStatusBar StatusBar { get; set; }

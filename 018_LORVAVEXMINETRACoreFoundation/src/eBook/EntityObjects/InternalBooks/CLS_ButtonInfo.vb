@@ -60,6 +60,8 @@ Namespace eBook.EntityObjects.InternalBooks
             ''' <summary>An outside program, as the satellites name it.</summary>
             ExternalProgramExe = Exe
             Program = Exe
+            ''' <summary>A report of the books (an element of Minetra), as Guardata names it.</summary>
+            ReportGenerator = ElementoDeMinetra
         End Enum
 
 #Region "Campos - Constantes"

@@ -90,8 +90,8 @@ Public Class ImportConfigForm
     Private Sub BarButtonItemModificar_ItemClick(ByVal sender As System.Object, _
                                                  ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemModificar.ItemClick
 
-        Dim CLS_Imp As New LORVAVEX.MINETRA.Satelites.Zalrevik.Core.BusinessLayer.CLS_gConf_ImportVirtualBAL
-        Dim INFO_Imp As New LORVAVEX.MINETRA.Satelites.Zalrevik.Core.EntityObjects.CLS_gConf_ImportVirtualInfo
+        Dim CLS_Imp As New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gConf_ImportVirtualBAL
+        Dim INFO_Imp As New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gConf_ImportVirtualInfo
 
         ' Confirmation is asked before the selection is checked, so with nothing selected the user
         ' answers Yes and then gets the selection warning.
@@ -225,7 +225,7 @@ Public Class ImportConfigForm
 
             Try
 
-                Dim CLS_Imp As New LORVAVEX.MINETRA.Satelites.Zalrevik.Core.BusinessLayer.CLS_gConf_ImportVirtualBAL
+                Dim CLS_Imp As New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gConf_ImportVirtualBAL
 
                 If lsvVirtualBooks.SelectedItems.Count = 0 Then
                     MessageBox.Show("Debe seleccionar una Configuracion", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
