@@ -11,7 +11,66 @@ Namespace DataLayer
     ''' Derived from CoreFoundation.eBook.DataLayer.Facturak.CLS_GeneralConfigDAL to add Methods
     ''' </summary>
     Public Class CLS_GeneralConfigDAO
-        Inherits CoreFoundation.eBook.DataLayer.Facturak.CLS_GeneralConfigDAL
+        Inherits Data.CLS_GeneralConfigDAL
+        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        Private Const CNT_AGENCIAS_MODOAUTO As String = "CNT_AGENCIAS_MODOAUTO"
+        Private Const CNT_ALLOWIMPORTUNAUTHORIZED As String = "CNT_ALLOWIMPORTUNAUTHORIZED"
+        Private Const CNT_APPENDTAXALWAYS As String = "CNT_APPENDTAXALWAYS"
+        Private Const CNT_CFDIENPRODUCCION As String = "CNT_CFDIENPRODUCCION"
+        Private Const CNT_CFDVERSION As String = "CNT_CFDVERSION"
+        Private Const CNT_CIERREDIARIOACTIVO As String = "CNT_CIERREDIARIOACTIVO"
+        Private Const CNT_CORREOS_PAGO As String = "CNT_CORREOS_PAGO"
+        Private Const CNT_CUENTA_PAGO_DEFAULT As String = "CNT_CUENTA_PAGO_DEFAULT"
+        Private Const CNT_CXCCONTABILIZAAUTOMATICA As String = "CNT_CXCCONTABILIZAAUTOMATICA"
+        Private Const CNT_ExInsert As String = "CNT_ExInsert"
+        Private Const CNT_ExUpdate As String = "CNT_ExUpdate"
+        Private Const CNT_FeedBackProcess As String = "CNT_FeedBackProcess"
+        Private Const CNT_FieldsOperation As String = "CNT_FieldsOperation"
+        Private Const CNT_FormatOutputName As String = "CNT_FormatOutputName"
+        Private Const CNT_HIDEEXCHANGERATEXML As String = "CNT_HIDEEXCHANGERATEXML"
+        Private Const CNT_ID As String = "CNT_ID"
+        Private Const CNT_IDGUARDATAPROJECT As String = "CNT_IDGUARDATAPROJECT"
+        Private Const CNT_IDINTEGRADOR As String = "CNT_IDINTEGRADOR"
+        Private Const CNT_IDSINFPROJECT As String = "CNT_IDSINFPROJECT"
+        Private Const CNT_IDVISTAFACTURASFIJAS As String = "CNT_IDVISTAFACTURASFIJAS"
+        Private Const CNT_IMPORTCFDIDENTITY As String = "CNT_IMPORTCFDIDENTITY"
+        Private Const CNT_IMPORTEDDIRECTORY As String = "CNT_IMPORTEDDIRECTORY"
+        Private Const CNT_IMPORTINPUTDIRECTORY As String = "CNT_IMPORTINPUTDIRECTORY"
+        Private Const CNT_IMPORTPROCESSPREFACTURAS As String = "CNT_IMPORTPROCESSPREFACTURAS"
+        Private Const CNT_IMPORTPROCESSSORTBY As String = "CNT_IMPORTPROCESSSORTBY"
+        Private Const CNT_IS_AUTOMATICSENDING2GUARDATA As String = "CNT_IS_AUTOMATICSENDING2GUARDATA"
+        Private Const CNT_IS_DIGITALIZADOR_FACTURAK As String = "CNT_IS_DIGITALIZADOR_FACTURAK"
+        Private Const CNT_IS_DIGITALIZADOR_VALIDANET As String = "CNT_IS_DIGITALIZADOR_VALIDANET"
+        Private Const CNT_IsAutoSendAcuse As String = "CNT_IsAutoSendAcuse"
+        Private Const CNT_IsPDFRequired As String = "CNT_IsPDFRequired"
+        Private Const CNT_IsSend2ClientGeneration As String = "CNT_IsSend2ClientGeneration"
+        Private Const CNT_KONESH_CUENTA As String = "CNT_KONESH_CUENTA"
+        Private Const CNT_KONESH_PASSWORD As String = "CNT_KONESH_PASSWORD"
+        Private Const CNT_KONESH_TOKEN As String = "CNT_KONESH_TOKEN"
+        Private Const CNT_KONESH_USUARIO As String = "CNT_KONESH_USUARIO"
+        Private Const CNT_KeepNameAfterImport As String = "CNT_KeepNameAfterImport"
+        Private Const CNT_MOSTRAR_FHR_CFD As String = "CNT_MOSTRAR_FHR_CFD"
+        Private Const CNT_NODECIMALESCFD As String = "CNT_NODECIMALESCFD"
+        Private Const CNT_OLDDAYSALLOWEDFORIMPORT As String = "CNT_OLDDAYSALLOWEDFORIMPORT"
+        Private Const CNT_PASSWORD As String = "CNT_PASSWORD"
+        Private Const CNT_PROJECTHISTORY As String = "CNT_PROJECTHISTORY"
+        Private Const CNT_PSECFDI As String = "CNT_PSECFDI"
+        Private Const CNT_PSECFDI_CONSULTAS As String = "CNT_PSECFDI_CONSULTAS"
+        Private Const CNT_PrintGeneration As String = "CNT_PrintGeneration"
+        Private Const CNT_REGIMENFISCAL As String = "CNT_REGIMENFISCAL"
+        Private Const CNT_SAVEGENERICPDF As String = "CNT_SAVEGENERICPDF"
+        Private Const CNT_SENDCFDI2MINETRA As String = "CNT_SENDCFDI2MINETRA"
+        Private Const CNT_SERIEPAGDEFAULT As String = "CNT_SERIEPAGDEFAULT"
+        Private Const CNT_SERIE_NC_DE_ANTICIPOS As String = "CNT_SERIE_NC_DE_ANTICIPOS"
+        Private Const CNT_SavePDFInDB As String = "CNT_SavePDFInDB"
+        Private Const CNT_SendMail2CC As String = "CNT_SendMail2CC"
+        Private Const CNT_TIPO_PAGO_CLIENTES As String = "CNT_TIPO_PAGO_CLIENTES"
+        Private Const CNT_USERNAME As String = "CNT_USERNAME"
+        Private Const CNT_VALIDARSOLOENSAT As String = "CNT_VALIDARSOLOENSAT"
+        Private Const CNT_VALIDATEFORWEBSERVICE As String = "CNT_VALIDATEFORWEBSERVICE"
+        Private Const CNT_VALIDATEXMLFORWEBSERVICE As String = "CNT_VALIDATEXMLFORWEBSERVICE"
+        Private Const CNT_VSInternaXML As String = "CNT_VSInternaXML"
+        Private Const CNT_VSLISTAS As String = "CNT_VSLISTAS"
 
 #Region "Variables"
         Public Const m_BookNamePrefix As String = "eFact_GralConfig"
@@ -29,77 +88,77 @@ Namespace DataLayer
                 If Not GeneralConfiguracionInfo Is Nothing Then
                     Dim fieldsvalues As New List(Of CLS_FieldValues)
                     With GeneralConfiguracionInfo
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDVERSION, CType(.CFDVersion, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDVERSION, CType(.CFDVersion, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         ' Booleans are stored as the text "1" or "0", tagged Entero. IIf returns
                         ' Object, so CType turns the boxed Integer into that string. IIf evaluates
                         ' both branches, which costs nothing here because both are constants.
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_MOSTRAR_FHR_CFD, CType(IIf(.MostrarFhaGenerarCFD, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_AGENCIAS_MODOAUTO, CType(IIf(.ModoAgenciasAuto, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI, CType(.PSECFDI, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDIENPRODUCCION, CType(IIf(.CFDIEnProduccion, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_MOSTRAR_FHR_CFD, CType(IIf(.MostrarFhaGenerarCFD, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_AGENCIAS_MODOAUTO, CType(IIf(.ModoAgenciasAuto, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI, CType(.PSECFDI, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDIENPRODUCCION, CType(IIf(.CFDIEnProduccion, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         ' Plain string properties such as credentials and folders are passed as
                         ' they stand on the object, with no FieldType tag and no conversion.
                         fieldsvalues.Add(New CLS_FieldValues(CNT_USERNAME, .UserName))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_PASSWORD, .Password))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTEDDIRECTORY, .ImportedDirectory))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTINPUTDIRECTORY, .ImportInputDirectory))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_OLDDAYSALLOWEDFORIMPORT, CType(.OldDaysAllowedForImport, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_ALLOWIMPORTUNAUTHORIZED, CType(IIf(.AllowImportUnauthorized, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTCFDIDENTITY, CType(IIf(.ImportCFDIdentity, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SENDCFDI2MINETRA, CType(IIf(.SendCFDIToMinetra, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_OLDDAYSALLOWEDFORIMPORT, CType(.OldDaysAllowedForImport, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_ALLOWIMPORTUNAUTHORIZED, CType(IIf(.AllowImportUnauthorized, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTCFDIDENTITY, CType(IIf(.ImportCFDIdentity, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SENDCFDI2MINETRA, CType(IIf(.SendCFDIToMinetra, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         ' Any nonzero value is stored as 1 and zero as 0. For example, 2 is saved
                         ' as 1, so Insert only ever writes 0 or 1 here.
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSPREFACTURAS, CType(IIf(.ImportProcessPrefacturas <> 0, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEFORWEBSERVICE, CType(IIf(.ValidateforWebService, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_NODECIMALESCFD, CType(.NoDecimalesCFD, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSPREFACTURAS, CType(IIf(.ImportProcessPrefacturas <> 0, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEFORWEBSERVICE, CType(IIf(.ValidateforWebService, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_NODECIMALESCFD, CType(.NoDecimalesCFD, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         ' Now.Year is the year on the local clock. The regime column is added only
                         ' when that year is 2012 or later; otherwise it is left out of the insert.
                         If Now.Year >= 2012 Then
                             fieldsvalues.Add(New CLS_FieldValues(CNT_REGIMENFISCAL, CType(.RegimenFiscal, String)))
                         End If
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEXMLFORWEBSERVICE, CType(IIf(.ValidateXMLforWebService, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CXCCONTABILIZAAUTOMATICA, CType(IIf(.CxCContabilizaAutomatica, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_HIDEEXCHANGERATEXML, CType(IIf(.HideExchangeRateXML, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEXMLFORWEBSERVICE, CType(IIf(.ValidateXMLforWebService, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CXCCONTABILIZAAUTOMATICA, CType(IIf(.CxCContabilizaAutomatica, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_HIDEEXCHANGERATEXML, CType(IIf(.HideExchangeRateXML, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IDINTEGRADOR, .IdIntegrador))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_TOKEN, .Konesh_token))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_CUENTA, .Konesh_cuenta))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_USUARIO, .Konesh_usuario))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_PASSWORD, .Konesh_password))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDVISTAFACTURASFIJAS, CType(.IdVistaFacturasFijas, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDGUARDATAPROJECT, CType(.IdGuardataProject, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_AUTOMATICSENDING2GUARDATA, CType(IIf(.IsAutomaticSending2Guardata, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_FACTURAK, CType(IIf(.IsDigitalizadorFacturak, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_VALIDANET, CType(IIf(.IsDigitalizadorValidaNET, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSSORTBY, CType(.ImportProcessSortBy, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SavePDFInDB, CType(IIf(.SavePDFInDB, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDVISTAFACTURASFIJAS, CType(.IdVistaFacturasFijas, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDGUARDATAPROJECT, CType(.IdGuardataProject, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_AUTOMATICSENDING2GUARDATA, CType(IIf(.IsAutomaticSending2Guardata, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_FACTURAK, CType(IIf(.IsDigitalizadorFacturak, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_VALIDANET, CType(IIf(.IsDigitalizadorValidaNET, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSSORTBY, CType(.ImportProcessSortBy, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SavePDFInDB, CType(IIf(.SavePDFInDB, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_FieldsOperation, .FieldsOperation))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsPDFRequired, CType(IIf(.IsPDFRequired, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsPDFRequired, CType(IIf(.IsPDFRequired, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_FormatOutputName, .FormatOutputName))
                         ' These three-state settings are converted with CType and tagged
                         ' Tres_Estados instead of going through the IIf 1/0 mapping used for the
                         ' boolean flags.
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsAutoSendAcuse, CType(.IsAutoSendAcuse, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsSend2ClientGeneration, CType(.SeEnviaAlGenerar, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PrintGeneration, CType(.SeImprimeAlGenerar, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CIERREDIARIOACTIVO, CType(.CierreDiarioActivo, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PROJECTHISTORY, CType(.IdProjectHistorial, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_KeepNameAfterImport, CType(.ConservaNombreOriginal, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SendMail2CC, CType(.SeEnviaCC, String), FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsAutoSendAcuse, CType(.IsAutoSendAcuse, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsSend2ClientGeneration, CType(.SeEnviaAlGenerar, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PrintGeneration, CType(.SeImprimeAlGenerar, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CIERREDIARIOACTIVO, CType(.CierreDiarioActivo, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PROJECTHISTORY, CType(.IdProjectHistorial, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_KeepNameAfterImport, CType(.ConservaNombreOriginal, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SendMail2CC, CType(.SeEnviaCC, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VSInternaXML, CType(.ValInterna, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDARSOLOENSAT, CType(.ValidarSoloEnSAT, String), FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDARSOLOENSAT, CType(.ValidarSoloEnSAT, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IDSINFPROJECT, CType(.IdSINFProject, String)))
                         ' This is the only field here with an explicit Cadena tag; other text
                         ' fields are passed without a type.
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, CType(.CuentaPagoDefault, String), FieldType.Cadena))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, CType(.CuentaPagoDefault, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Cadena))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VSLISTAS, CType(.ValListas, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_FeedBackProcess, CType(.FeedBackProcess, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_FeedBackProcess, CType(.FeedBackProcess, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_SERIE_NC_DE_ANTICIPOS, CType(.SerieNCAnticipo, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_APPENDTAXALWAYS, CType(.AppendTaxAlways, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SAVEGENERICPDF, CType(IIf(.GenericPDF, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIEPAGDEFAULT, CType(.SeriePAGDefault, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_TIPO_PAGO_CLIENTES, CType(.TipoPagoClientes, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_APPENDTAXALWAYS, CType(.AppendTaxAlways, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SAVEGENERICPDF, CType(IIf(.GenericPDF, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIEPAGDEFAULT, CType(.SeriePAGDefault, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_TIPO_PAGO_CLIENTES, CType(.TipoPagoClientes, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_CORREOS_PAGO, CType(.CorreosPago, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI_CONSULTAS, CType(.PSECFDIconsultas, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI_CONSULTAS, CType(.PSECFDIconsultas, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                     End With
                     ' m_BookName and ConnectionString are not declared in this class. They come
                     ' from the inherited CLS_GeneralConfigDAL.
@@ -134,66 +193,66 @@ Namespace DataLayer
                         Dim fieldsvalues As New List(Of CLS_FieldValues)
                         ' Id is the first field in the list and is also passed to UpdateinBook on
                         ' its own below.
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_ID, CType(.Id, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDVERSION, CType(.CFDVersion, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_MOSTRAR_FHR_CFD, CType(IIf(.MostrarFhaGenerarCFD, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_AGENCIAS_MODOAUTO, CType(IIf(.ModoAgenciasAuto, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI, CType(.PSECFDI, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDIENPRODUCCION, CType(IIf(.CFDIEnProduccion, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_ID, CType(.Id, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDVERSION, CType(.CFDVersion, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_MOSTRAR_FHR_CFD, CType(IIf(.MostrarFhaGenerarCFD, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_AGENCIAS_MODOAUTO, CType(IIf(.ModoAgenciasAuto, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI, CType(.PSECFDI, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CFDIENPRODUCCION, CType(IIf(.CFDIEnProduccion, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_USERNAME, .UserName))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_PASSWORD, .Password))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTEDDIRECTORY, .ImportedDirectory))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTINPUTDIRECTORY, .ImportInputDirectory))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_OLDDAYSALLOWEDFORIMPORT, CType(.OldDaysAllowedForImport, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_ALLOWIMPORTUNAUTHORIZED, CType(IIf(.AllowImportUnauthorized, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTCFDIDENTITY, CType(IIf(.ImportCFDIdentity, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SENDCFDI2MINETRA, CType(IIf(.SendCFDIToMinetra, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSPREFACTURAS, CType(.ImportProcessPrefacturas, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEFORWEBSERVICE, CType(IIf(.ValidateforWebService, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_NODECIMALESCFD, CType(.NoDecimalesCFD, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_OLDDAYSALLOWEDFORIMPORT, CType(.OldDaysAllowedForImport, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_ALLOWIMPORTUNAUTHORIZED, CType(IIf(.AllowImportUnauthorized, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTCFDIDENTITY, CType(IIf(.ImportCFDIdentity, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SENDCFDI2MINETRA, CType(IIf(.SendCFDIToMinetra, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSPREFACTURAS, CType(.ImportProcessPrefacturas, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEFORWEBSERVICE, CType(IIf(.ValidateforWebService, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_NODECIMALESCFD, CType(.NoDecimalesCFD, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         ' Same clock rule as in Insert: the regime is written only when the local
                         ' year is 2012 or later.
                         If Now.Year >= 2012 Then
                             fieldsvalues.Add(New CLS_FieldValues(CNT_REGIMENFISCAL, CType(.RegimenFiscal, String)))
                         End If
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEXMLFORWEBSERVICE, CType(IIf(.ValidateXMLforWebService, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CXCCONTABILIZAAUTOMATICA, CType(IIf(.CxCContabilizaAutomatica, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_HIDEEXCHANGERATEXML, CType(IIf(.HideExchangeRateXML, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEXMLFORWEBSERVICE, CType(IIf(.ValidateXMLforWebService, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CXCCONTABILIZAAUTOMATICA, CType(IIf(.CxCContabilizaAutomatica, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_HIDEEXCHANGERATEXML, CType(IIf(.HideExchangeRateXML, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IDINTEGRADOR, .IdIntegrador))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_TOKEN, .Konesh_token))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_CUENTA, .Konesh_cuenta))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_USUARIO, .Konesh_usuario))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KONESH_PASSWORD, .Konesh_password))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDVISTAFACTURASFIJAS, CType(.IdVistaFacturasFijas, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDGUARDATAPROJECT, CType(.IdGuardataProject, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_AUTOMATICSENDING2GUARDATA, CType(IIf(.IsAutomaticSending2Guardata, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_FACTURAK, CType(IIf(.IsDigitalizadorFacturak, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_VALIDANET, CType(IIf(.IsDigitalizadorValidaNET, 1, 0), String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSSORTBY, CType(.ImportProcessSortBy, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SavePDFInDB, CType(IIf(.SavePDFInDB, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDVISTAFACTURASFIJAS, CType(.IdVistaFacturasFijas, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IDGUARDATAPROJECT, CType(.IdGuardataProject, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_AUTOMATICSENDING2GUARDATA, CType(IIf(.IsAutomaticSending2Guardata, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_FACTURAK, CType(IIf(.IsDigitalizadorFacturak, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IS_DIGITALIZADOR_VALIDANET, CType(IIf(.IsDigitalizadorValidaNET, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IMPORTPROCESSSORTBY, CType(.ImportProcessSortBy, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SavePDFInDB, CType(IIf(.SavePDFInDB, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_FieldsOperation, .FieldsOperation))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsPDFRequired, CType(IIf(.IsPDFRequired, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsPDFRequired, CType(IIf(.IsPDFRequired, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_FormatOutputName, .FormatOutputName))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsAutoSendAcuse, CType(.IsAutoSendAcuse, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsSend2ClientGeneration, CType(.SeEnviaAlGenerar, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PrintGeneration, CType(.SeImprimeAlGenerar, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CIERREDIARIOACTIVO, CType(.CierreDiarioActivo, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PROJECTHISTORY, CType(.IdProjectHistorial, String), FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_KeepNameAfterImport, CType(.ConservaNombreOriginal, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SendMail2CC, CType(.SeEnviaCC, String), FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsAutoSendAcuse, CType(.IsAutoSendAcuse, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_IsSend2ClientGeneration, CType(.SeEnviaAlGenerar, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PrintGeneration, CType(.SeImprimeAlGenerar, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CIERREDIARIOACTIVO, CType(.CierreDiarioActivo, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PROJECTHISTORY, CType(.IdProjectHistorial, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_KeepNameAfterImport, CType(.ConservaNombreOriginal, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SendMail2CC, CType(.SeEnviaCC, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VSInternaXML, CType(.ValInterna, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDARSOLOENSAT, CType(.ValidarSoloEnSAT, String), FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDARSOLOENSAT, CType(.ValidarSoloEnSAT, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IDSINFPROJECT, CType(.IdSINFProject, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, CType(.CuentaPagoDefault, String), FieldType.Cadena))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, CType(.CuentaPagoDefault, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Cadena))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VSLISTAS, CType(.ValListas, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_FeedBackProcess, CType(.FeedBackProcess, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_FeedBackProcess, CType(.FeedBackProcess, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_SERIE_NC_DE_ANTICIPOS, CType(.SerieNCAnticipo, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_APPENDTAXALWAYS, CType(.AppendTaxAlways, String), FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SAVEGENERICPDF, CType(IIf(.GenericPDF, 1, 0), String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_APPENDTAXALWAYS, CType(.AppendTaxAlways, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SAVEGENERICPDF, CType(IIf(.GenericPDF, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_SERIEPAGDEFAULT, CType(.SeriePAGDefault, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_TIPO_PAGO_CLIENTES, CType(.TipoPagoClientes, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_TIPO_PAGO_CLIENTES, CType(.TipoPagoClientes, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_CORREOS_PAGO, CType(.CorreosPago, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI_CONSULTAS, CType(.PSECFDIconsultas, String), FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI_CONSULTAS, CType(.PSECFDIconsultas, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         ' The fourth argument here is the record Id, where Insert passes
                         ' ConnectionString at that position.
                         Dim result = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(m_BookName, fieldsvalues, Nothing, GeneralConfiguracionInfo.Id)
