@@ -46,7 +46,7 @@ Partial Public Class BulkXmlImportForm
 
 #Region " Addenda NumOrden "
 
-    Public Function GetAddendaNumOrden(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo, ByVal AddendaNumOrden As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info) As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info
+    Public Shared Function GetAddendaNumOrden(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo, ByVal AddendaNumOrden As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info) As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info
 
         Try
 
@@ -96,7 +96,7 @@ Partial Public Class BulkXmlImportForm
 
 #Region " Vales De Despensa "
 
-    Public Function GetComplementoValesDeDespensa(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo) As Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info
+    Public Shared Function GetComplementoValesDeDespensa(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo) As Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info
 
         Dim tmpEdoCtaCombustible As New Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info
         Dim tmpDetalle As New List(Of Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensaDET_Info)

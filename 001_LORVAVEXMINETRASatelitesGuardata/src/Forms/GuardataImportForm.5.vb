@@ -446,7 +446,7 @@ Partial Public Class GuardataImportForm
 
                                     ' Rows are skipped without a message when the user lacks the
                                     ' cancel permission.
-                                    If GuardataPermissions(eGuardataPermissions.Cancelar) Then
+                                    If GuardataPermissions(GUARDAT_ACCESS.PERMITIR_CANCELAR) Then
 
                                         Dim handlerCFDLib As New FacturaHandler
 

@@ -447,6 +447,78 @@ Partial Public Class GuardataImportForm2
 
         Return ComprobanteRow
     End Function
+#Region "Company and database download"
+    ''' <summary>
+    ''' The company the documents are imported for; without its data the user is told to configure
+    ''' it and the form closes.
+    ''' </summary>
+    Private Sub LoadCompanyConfig_()
+        CompanyInfo = New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo()
+        If CompanyInfo Is Nothing Then
+            If Not IsAutomatic Then MessageBox.Show("Configure los datos de la compañia antes de continuar.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Me.Close()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The server ServerConfigId and its column bindings, as DbImportConfigForm keeps them in its
+    ''' file; False, with the reason, when either is missing.
+    ''' </summary>
+    Private Function VerifyServerConfig() As Boolean
+        Dim Config As CLS_ExternalTable_Info = Nothing
+        If IO.File.Exists(DbImportConfigForm.FileConfigName) Then Config = CLS_ExternalTable_Info.LoadFromFile(DbImportConfigForm.FileConfigName)
+        If Config IsNot Nothing AndAlso Config.ServerConfig IsNot Nothing AndAlso Config.BindingFields IsNot Nothing Then
+            ServerConfigInfo = Config.ServerConfig.Find(Function(s) s.Id = ServerConfigId)
+            BindingFieldsInfo = Config.BindingFields.Find(Function(b) b.ConfigId = ServerConfigId)
+        End If
+        If ServerConfigInfo Is Nothing OrElse BindingFieldsInfo Is Nothing Then
+            If Not IsAutomatic Then MessageBox.Show(String.Format("No se encontró la configuración del servidor {0}.", ServerConfigId), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return False
+        End If
+        ConnectionStringEx = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(ServerConfigInfo.Server, ServerConfigInfo.UserName, ServerConfigInfo.Password, ServerConfigInfo.DataBaseName)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes the XML of the server table's rows not yet processed, a thousand at a time, into the
+    ''' import folder that the search then imports, and marks those rows processed ("1").
+    ''' </summary>
+    Private Sub DescargarXmlPorPaquetes()
+        Dim Binding = Function(Name As String) BindingFieldsInfo.Field.Find(Function(f) f.FieldName = Name).BindingFieldName
+        Dim XMLAccess As New Core.BusinessLayer.CLS_InterfazSql_BAL
+        Dim Filter As String = String.Format("ISNULL({0}, 0) = 0", Binding("Procesado"))
+        Dim Pending As Integer = XMLAccess.GetTotalCFDI(ServerConfigInfo.TableName, Filter, ConnectionStringEx)
+        IO.Directory.CreateDirectory(ImportXmlPathButtonEdit.Text)
+        Do While Pending > 0
+            Dim Rows As DataTable = XMLAccess.GetXMLCFDIByRange(ServerConfigInfo.TableName, 0, 1000, String.Format("{0}, {1}", Binding("XML"), Binding("XMLName")), Filter, Binding("Fecha"), ConnectionStringEx)
+            If Rows Is Nothing OrElse Rows.Rows.Count = 0 Then Exit Do
+            Dim Written As New List(Of String)
+            For Each Row As DataRow In Rows.Rows
+                Dim Name As String = CStr(Row(Binding("XMLName")))
+                IO.File.WriteAllText(IO.Path.Combine(ImportXmlPathButtonEdit.Text, IO.Path.GetFileName(Name)), CStr(Row(Binding("XML"))))
+                Written.Add(Name)
+            Next
+            XMLAccess.UpdateStatuImport(ServerConfigInfo.TableName, Written, Binding("Procesado"), Binding("XMLName"), "1", ConnectionStringEx)
+            Pending -= Rows.Rows.Count
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' The order-number addenda and the food-voucher complement of the file of a row of the grid,
+    ''' read from its XML as BulkXmlImportForm reads them from a document.
+    ''' </summary>
+    Private Function GetAddendanumOrden(ByVal Row As DataRow, ByVal AddendaNumOrden As CLS_AddendaNumOrden_Info) As CLS_AddendaNumOrden_Info
+        Return BulkXmlImportForm.GetAddendaNumOrden(DocumentOf(Row), AddendaNumOrden)
+    End Function
+
+    Private Function GetComplementoValesDeDespensa(ByVal Row As DataRow, ByVal ValesDeDespensa As Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info) As Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info
+        Return BulkXmlImportForm.GetComplementoValesDeDespensa(DocumentOf(Row))
+    End Function
+
+    Private Shared Function DocumentOf(ByVal Row As DataRow) As Facturak.Entity.CLS_gMaestraInfo
+        Return New Facturak.Entity.CLS_gMaestraInfo With {.XML = IO.File.ReadAllText(CStr(Row("FullFileName"))), .uuid = CStr(Row("UUID"))}
+    End Function
+#End Region
 #End Region
 End Class
 End Namespace

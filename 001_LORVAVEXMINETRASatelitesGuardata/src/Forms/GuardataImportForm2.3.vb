@@ -124,7 +124,7 @@ Partial Public Class GuardataImportForm2
 #End Region
 
 #Region "GetDirectoryFiles_"
-    Private Sub GetDirectoryFiles_(ByVal Directory As String, ByVal MoveXML As Boolean)
+    Private Sub GetDirectoryFiles(ByVal Directory As String, ByVal MoveXML As Boolean)
         Try
             ' Obtenemos los archivos del directorio y sub-directorios que dentro del rango de fechas elegidos.
             SetProgramMessage("Obteniendo información del directorio...")
