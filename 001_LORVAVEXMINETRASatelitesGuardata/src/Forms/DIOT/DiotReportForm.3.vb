@@ -34,46 +34,10 @@ Partial Public Class DiotReportForm
             Period = $"{MonthsComboBoxEdit.Text} de {YearsComboBoxEdit.Text}"
 
             OperacionTabPane.SelectedPage = FacturasTabNavigationPage
-            ' The buttons stay disabled until the worker reaches EnableButtons inside the
-            ' RunAction below.
+            ' The buttons stay disabled until the DIOT is built (its UPDATEDIOT step enables them).
             DisableButtons()
 
-            Callback.RunMethod(New Thread(
-                Sub()
-                    'Incializar las configuraciones
-                    InitializeConfig()
-
-                    ' The grid and the RowStyle handler read this table, so it is replaced here on
-                    ' the worker thread before the UI update runs.
-                    dtFacturasDiot = DIOT_BAL.GetDiot(format, month, year, Tenant.ACTIVE_EJERCICIO,
-                                                      configInfo.configGeneral.DelimitadorFacturas, configInfo.configGeneral.IdentificadoresFacturas,
-                                                      configInfo.configGeneral.QuitarIGVEnero2022)
-
-
-                    Dim iSimpleReportType As eSimple_Report_Type = eSimple_Report_Type.TODO
-                    appearance = New ApplicationAppearance(configInfo)
-                    selecteditem = iSimpleReportType <> eSimple_Report_Type.NADA
-
-                    If selecteditem Then
-
-                        ' The account catalog is reloaded on every search, but only when
-                        ' selecteditem is true.
-                        Catalogo_Cuentas = DIOT_BAL.GetCatalogoCuentas()
-
-                        ' Button and export work is grouped in RunAction rather than run directly
-                        ' on this worker thread.
-                        RunAction(Sub()
-                                      EnableButtons()
-
-                                      ' The workbook export runs before the text export.
-                                      ExportToXLSWorkbook()
-                                      ExportToTxt()
-
-
-                                  End Sub)
-
-                    End If
-                End Sub))
+            Callback.RunMethod(New Thread(Sub() LoadData(year, month, format)))
 
         Catch ex As Exception
             MessageBox.Show($"SearchSimpleButton_Click: {ex.Message}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -88,26 +52,7 @@ Partial Public Class DiotReportForm
 
             Period = $"{MonthsComboBoxEdit.Text} de {YearsComboBoxEdit.Text}"
 
-            Callback.RunMethod(New Thread(
-                Sub()
-                    'Incializar las configuraciones
-                    InitializeConfig()
-
-                    ' The exercise is only known after InitializeConfig, so this check cannot move
-                    ' ahead of it.
-                    If Not String.IsNullOrEmpty(_ACTIVE_EJERCICIO) Then
-
-                        RunAction(Sub()
-                                      'Finalizando proceso
-
-
-                                      MessageBox.Show("La Declaración Informativa a terceros para generarse debe incluir las operaciones con proveedores, donde el importe de actividades efectivamente pagadas (facturas pagadas en el periodo) de $100,000.00 o mas pesos, incluyendo IVA, realizada a cada una de ellos, en el año inmediato anterior (base: pagos efectivamente realizados en el periodo, incluida la parte no acreditable del impuesto al valor agregado cuando se trate del regimen de personas morales con fines no lucrativos).", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                      MessageBox.Show(String.Format("Declaración Informativa a terceros generada exitosamente."), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                  End Sub)
-                    Else
-                        Throw New Exception("No se encontró el ejercicio configurado.")
-                    End If
-                End Sub))
+            Callback.RunMethod(New Thread(Sub() LoadData(pYear, pMonth, nounelem)))
 
         Catch ex As Exception
             MessageBox.Show($"GenerateDIOTButtonItem_ItemClick_1: {ex.Message}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -125,14 +70,7 @@ Partial Public Class DiotReportForm
 
                 ' An empty path ends the action without writing a file.
                 If Not String.IsNullOrEmpty(filePath) Then
-                    Callback.RunMethod(New Thread(
-                        Sub()
-                            DIOT_BAL.ExportToBatchDiot(dtDiot, filePath, _ACTIVE_EJERCICIO)
-
-                            RunAction(Sub()
-                                          MessageBox.Show($"Batch guardado exitosamente.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                      End Sub)
-                        End Sub))
+                    Callback.RunMethod(New Thread(Sub() SaveBatch(filePath)))
                 End If
             Else
                 MessageBox.Show($"No se encontrarón Facturas validas para generar el archivo Batch", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -154,14 +92,7 @@ Partial Public Class DiotReportForm
                                                                               $"{FileName}.xls")
 
                 If Not String.IsNullOrEmpty(filePath) Then
-                    Callback.RunMethod(New Thread(
-                        Sub()
-                            DIOT_BAL.ExportToExcelDiot(filePath)
-
-                            RunAction(Sub()
-                                          MessageBox.Show($"Archivo EXCEL generado exitosamente.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                      End Sub)
-                        End Sub))
+                    Callback.RunMethod(New Thread(Sub() SaveExcel(filePath, True)))
                 End If
             Else
                 MessageBox.Show($"No se encontrarón Facturas validas para generar el archivo excel", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

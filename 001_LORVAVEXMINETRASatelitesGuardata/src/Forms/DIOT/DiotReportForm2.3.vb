@@ -46,7 +46,7 @@ Namespace Forms.DIOT
                 ' The year, month and type are read into locals here, on the UI thread, so the
                 ' worker thread never touches the combo boxes. The months list is
                 ' Enero..Diciembre, so index 0..11 becomes month 1..12.
-                Call Callback.RunMethod(New Threading.Thread(Sub() LoadFacturasRecibidas(year, month, typeComp)))
+                Call Callback.RunMethod(New Threading.Thread(Sub() LoadData(year, month, typeComp)))
 
             Catch ex As Exception
                 MessageBox.Show($"SearchSimpleButton_Click: {ex.Message}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -65,7 +65,7 @@ Namespace Forms.DIOT
                 Period = String.Format("{0} de {1}", MonthsComboBoxEdit.Text, YearsComboBoxEdit.Text)
                 ' This captures the values the same way as the search, but tags the work "DIOT"
                 ' instead of "pagos".
-                Call Callback.RunMethod(New Threading.Thread(Sub() GenerateDIOT(year, month, typeComp)))
+                Call Callback.RunMethod(New Threading.Thread(Sub() LoadData(year, month, typeComp)))
 
             Catch ex As Exception
                 MessageBox.Show($"SearchSimpleButton_Click: {ex.Message}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -92,7 +92,7 @@ Namespace Forms.DIOT
                 If dtDiot IsNot Nothing AndAlso dtDiot.Rows.Count > 0 Then
                     Dim FilePath As String = CLS_FileAccess.PerformSaveFileDialog("Guardar archivo", "Libro de Excel (*.xls)|*.xls", ".xls", $"{FileName}.xls")
                     If Not String.IsNullOrEmpty(FilePath) Then
-                        Call Callback.RunMethod(New Threading.Thread(Sub() SaveXls(FilePath)))
+                        Call Callback.RunMethod(New Threading.Thread(Sub() SaveExcel(FilePath, True)))
                     End If
                 Else
                     MessageBox.Show("No se encontrarón Facturas validas para generar el archivo excel", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
