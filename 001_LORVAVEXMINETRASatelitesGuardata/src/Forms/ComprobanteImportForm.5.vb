@@ -88,7 +88,7 @@ Partial Public Class ComprobanteImportForm
             Dim dtInicio As Date = CDate(FiniTextEdit.EditValue)
             Dim dtFinal As Date = CDate(FfinTextEdit.EditValue)
             gConfiguracionWSBAL = New Core.BusinessLayer.CLS_gConfiguracionWS_BAL
-            Dim ConfiguracionInfo As EntityObjects.CLS_gConfiguracionWS_Info
+            Dim ConfiguracionInfo As Facturak.Entities.Guardata.CLS_gConfiguracionWS_Info
             ConfiguracionInfo = gConfiguracionWSBAL.GetEntityObject()
             If ConfiguracionInfo Is Nothing Then
                 Throw New Exception("No se ha encontrado la configuración del Web service")
@@ -285,7 +285,7 @@ Partial Public Class ComprobanteImportForm
     Function ConnectionWS() As SI_ListaXML_OBClient
         Try
             gConfiguracionWSBAL = New Core.BusinessLayer.CLS_gConfiguracionWS_BAL
-            Dim ConfiguracionInfo As EntityObjects.CLS_gConfiguracionWS_Info
+            Dim ConfiguracionInfo As Facturak.Entities.Guardata.CLS_gConfiguracionWS_Info
             ConfiguracionInfo = gConfiguracionWSBAL.GetEntityObject()
             If ConfiguracionInfo Is Nothing Then
                 Throw New Exception("No se ha encontrado la configuración del Web service")

@@ -10,6 +10,8 @@ namespace CrystalDecisions.Shared
 
         public object ExportFormatOptions { get; set; }
 
+        public object FormatOptions { get; set; }
+
         public object DestinationOptions { get; set; }
     }
 }
