@@ -186,6 +186,21 @@ namespace CFDLib.Bussines
             return new CfdiStatusInfo { UUID = uuid, Fecha = DateTime.Now, PAC = "ComercioDigital", AcuseXml = answer };
         }
 
+        /// <summary>
+        /// Cancels at Comercio Digital (production) the CFDI of this XML, whose issuer's RFC and UUID
+        /// are read from it, as Guardata's cancel button asks. The caller holds no account or CSD
+        /// for the service, so none is sent and the service answers; its answer is returned.
+        /// </summary>
+        public string ComercioDigitalCancelaCFDI(string xml)
+        {
+            XmlDocument document = new XmlDocument();
+            document.LoadXml(xml);
+            string rfc = GetAttributeFromNode(document, "Emisor", "Rfc");
+            if (rfc.Length == 0) rfc = GetAttributeFromNode(document, "Emisor", "rfc");
+            return lib_rest2.H.cancela_uuid(string.Empty, string.Empty, rfc, GetAttributeFromNode(document, "TimbreFiscalDigital", "UUID"),
+                new byte[0], new byte[0], string.Empty, false, true);
+        }
+
         private static IOAcuseCancelacion InvoiceOneCancela(bool enProduccion, string usuario, string password, string rfcEmisor, string[] uuids, byte[] pfx, string pfxPassword)
         {
             Guid[] list = new Guid[uuids.Length];
