@@ -230,8 +230,8 @@ Partial Public Class BulkXmlImportForm
                                     ' the file as a success.
                                     If XMLvalidator.IsValid(cEBook) Then
                                         DTResults("ResultMessage") = "Procesando.."
-                                        Dim NewComprobante3_3 As New cfdv3_3.Comprobante
-                                        Dim NewComprobante32 As New cfdv3_2.Comprobante
+                                        Dim NewComprobante3_3 As New Facturak.EntityObjects.cfdv3_3.Comprobante
+                                        Dim NewComprobante32 As New Facturak.EntityObjects.cfdv3_2.Comprobante
                                         Dim XMLio1 As New CLS_IoXMLBAL
                                         ' CreategComprobanteObject below reads this NewgMaestra,
                                         ' holding the current file's XML, before NewgMaestra is
@@ -247,7 +247,7 @@ Partial Public Class BulkXmlImportForm
                                         ' Any version other than "3.3" goes through the 3.2
                                         ' loader.
                                         If VersionXML = "3.3" Then
-                                            NewComprobante3_3 = cfdv3_3.Comprobante.LoadFromFile(cEBook)
+                                            NewComprobante3_3 = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(cEBook)
                                             NewgMaestra = CLS_IoXMLBAL.CreategMaestraObject(DTResults)
                                             NewComprobanteInfo = XMLio1.CreategComprobanteObject3_3(NewComprobanteInfo, NewComprobante3_3, cEBook)
                                             ' The discount is stored as Double.
@@ -261,7 +261,7 @@ Partial Public Class BulkXmlImportForm
                                             ValesDeDespensa_Info = GetComplementoValesDeDespensa(NewgMaestra)
 
                                         Else
-                                            NewComprobante32 = cfdv3_2.Comprobante.LoadFromFile(cEBook)
+                                            NewComprobante32 = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(cEBook)
                                             NewgMaestra = CLS_IoXMLBAL.CreategMaestraObject(DTResults)
                                             XMLvalidator.SetImpuestoISH(NewgMaestra, NewComprobante32)
                                             NewComprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(NewComprobanteInfo, NewComprobante32, cEBook)
@@ -337,27 +337,27 @@ Partial Public Class BulkXmlImportForm
                                         '################### importar recibo de nomina  ############################################
                                         '############################################################################################
                                         Dim ReciboBal As New CLS_ReciboBAL
-                                        Dim cfdv3_2Info As New cfdv3_2.Comprobante
+                                        Dim cfdv3_2Info As New Facturak.EntityObjects.cfdv3_2.Comprobante
                                         Dim NominaList As List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity) = New List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)
                                         Dim NominaInfo As New CFDLib.Entities.NominaEntity
 
                                         If NewgMaestra.Origen = "Recibos de Nómina" Then
                                             Dim RNversionXML As String = ""
                                             If VersionXML = "3.3" Then
-                                                ' ReciboBal takes a cfdv3_2.Comprobante, so a 3.3
+                                                ' ReciboBal takes a Facturak.EntityObjects.cfdv3_2.Comprobante, so a 3.3
                                                 ' receipt is copied into that shape. Address fields
                                                 ' are blank strings and ClaveUnidad fills unidad.
-                                                cfdv3_2Info.Complemento = New cfdv3_2.ComprobanteComplemento
+                                                cfdv3_2Info.Complemento = New Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento
                                                 cfdv3_2Info.Complemento.Any = NewComprobante3_3.Complemento.Any
 
-                                                cfdv3_2Info.Emisor = New cfdv3_2.ComprobanteEmisor
+                                                cfdv3_2Info.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor
                                                 cfdv3_2Info.Emisor.rfc = NewComprobante3_3.Emisor.Rfc
                                                 cfdv3_2Info.Emisor.nombre = NewComprobante3_3.Emisor.Nombre
 
-                                                cfdv3_2Info.Receptor = New cfdv3_2.ComprobanteReceptor
+                                                cfdv3_2Info.Receptor = New Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor
                                                 cfdv3_2Info.Receptor.rfc = NewComprobante3_3.Receptor.Rfc
                                                 cfdv3_2Info.Receptor.nombre = NewComprobante3_3.Receptor.Nombre
-                                                cfdv3_2Info.Receptor.Domicilio = New cfdv3_2.t_Ubicacion
+                                                cfdv3_2Info.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion
                                                 cfdv3_2Info.Receptor.Domicilio.calle = ""
                                                 cfdv3_2Info.Receptor.Domicilio.noExterior = ""
                                                 cfdv3_2Info.Receptor.Domicilio.noInterior = ""
@@ -378,9 +378,9 @@ Partial Public Class BulkXmlImportForm
                                                 cfdv3_2Info.formaDePago = NewComprobante3_3.FormaPago
                                                 cfdv3_2Info.subTotal = NewComprobante3_3.SubTotal
                                                 cfdv3_2Info.total = NewComprobante3_3.Total
-                                                cfdv3_2Info.Conceptos = New List(Of cfdv3_2.ComprobanteConcepto)
-                                                For Each concepto33 As cfdv3_3.ComprobanteConcepto In NewComprobante3_3.Conceptos
-                                                    Dim concepto32 As New cfdv3_2.ComprobanteConcepto
+                                                cfdv3_2Info.Conceptos = New List(Of Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto)
+                                                For Each concepto33 As Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto In NewComprobante3_3.Conceptos
+                                                    Dim concepto32 As New Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto
                                                     concepto32.cantidad = concepto33.Cantidad
                                                     concepto32.descripcion = concepto33.Descripcion
                                                     concepto32.importe = concepto33.Importe

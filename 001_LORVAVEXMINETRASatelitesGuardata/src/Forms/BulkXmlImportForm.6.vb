@@ -170,8 +170,8 @@ Namespace Forms
                                 If XMLBusiness.IsValid(FileToProcessFullPath) Then
                                     newrow("ResultMessage") = "Procesando.."
 
-                                    Dim xmlv3_3 As New cfdv3_3.Comprobante
-                                    Dim xmlv3_2 As New cfdv3_2.Comprobante
+                                    Dim xmlv3_3 As New Facturak.EntityObjects.cfdv3_3.Comprobante
+                                    Dim xmlv3_2 As New Facturak.EntityObjects.cfdv3_2.Comprobante
                                     Dim ComprobanteXMLBusiness As New CLS_IoXMLBAL
                                     ' The XML text must be on gMaestraInfo before the next call,
                                     ' which builds the voucher object from it. gMaestraInfo itself
@@ -186,7 +186,7 @@ Namespace Forms
                                     ' Only "3.3" takes this branch. Any other version, not only
                                     ' "3.2", is loaded with the 3.2 reader.
                                     If version = "3.3" Then
-                                        xmlv3_3 = cfdv3_3.Comprobante.LoadFromFile(FileToProcessFullPath)
+                                        xmlv3_3 = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FileToProcessFullPath)
                                         gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(newrow)
                                         gcomprobanteInfo = ComprobanteXMLBusiness.CreategComprobanteObject3_3(gcomprobanteInfo, xmlv3_3, FileToProcessFullPath)
                                         UUID = gMaestraInfo.uuid
@@ -199,7 +199,7 @@ Namespace Forms
                                         vales_del_despenso = GetComplementoValesDeDespensa(gMaestraInfo)
 
                                     Else
-                                        xmlv3_2 = cfdv3_2.Comprobante.LoadFromFile(FileToProcessFullPath)
+                                        xmlv3_2 = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FileToProcessFullPath)
                                         gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(newrow)
                                         ' Only the 3.2 path calls SetImpuestoISH.
                                         XMLBusiness.SetImpuestoISH(gMaestraInfo, xmlv3_2)
@@ -279,7 +279,7 @@ Namespace Forms
                                     ' [03/02/2016]
 
                                     Dim reciboDA As New CLS_ReciboBAL
-                                    Dim comprobante32 As New cfdv3_2.Comprobante
+                                    Dim comprobante32 As New Facturak.EntityObjects.cfdv3_2.Comprobante
                                     Dim nomina_list As New List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)
                                     Dim nomina_entity As New CFDLib.Entities.NominaEntity
                                     ' This is an exact string compare, accent included. Any other
@@ -291,11 +291,11 @@ Namespace Forms
                                             ' payroll document is copied field by field into one.
                                             ' The receiver address is filled with empty strings
                                             ' rather than left Nothing.
-                                            comprobante32.Complemento = New cfdv3_2.ComprobanteComplemento
+                                            comprobante32.Complemento = New Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento
                                             comprobante32.Complemento.Any = xmlv3_3.Complemento.Any
-                                            comprobante32.Emisor = New cfdv3_2.ComprobanteEmisor With {.rfc = xmlv3_3.Emisor.Rfc, .nombre = xmlv3_3.Emisor.Nombre}
-                                            comprobante32.Receptor = New cfdv3_2.ComprobanteReceptor With {.rfc = xmlv3_3.Receptor.Rfc, .nombre = xmlv3_3.Receptor.Nombre}
-                                            comprobante32.Receptor.Domicilio = New cfdv3_2.t_Ubicacion With {
+                                            comprobante32.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor With {.rfc = xmlv3_3.Emisor.Rfc, .nombre = xmlv3_3.Emisor.Nombre}
+                                            comprobante32.Receptor = New Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor With {.rfc = xmlv3_3.Receptor.Rfc, .nombre = xmlv3_3.Receptor.Nombre}
+                                            comprobante32.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion With {
                                                 .calle = "",
                                                 .noExterior = "",
                                                 .noInterior = "",
@@ -317,9 +317,9 @@ Namespace Forms
                                             comprobante32.subTotal = xmlv3_3.SubTotal
                                             comprobante32.total = xmlv3_3.Total
 
-                                            comprobante32.Conceptos = New List(Of cfdv3_2.ComprobanteConcepto)
+                                            comprobante32.Conceptos = New List(Of Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto)
                                             For Each concepto In xmlv3_3.Conceptos
-                                                Dim concepto_32 As New cfdv3_2.ComprobanteConcepto
+                                                Dim concepto_32 As New Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto
                                                 concepto_32.cantidad = concepto.Cantidad
                                                 concepto_32.descripcion = concepto.Descripcion
                                                 concepto_32.importe = concepto.Importe

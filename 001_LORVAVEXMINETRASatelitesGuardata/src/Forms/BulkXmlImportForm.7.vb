@@ -18,7 +18,7 @@ Partial Public Class BulkXmlImportForm
 
 #Region " Methods "
 
-    Private Function GetDescuento33(Comprobante As Guardata.Core.EntityObjects.cfdv3_3.Comprobante) As Decimal
+    Private Function GetDescuento33(Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As Decimal
 
         Dim tmpDescuento As Double = Comprobante.Descuento
 
@@ -34,7 +34,7 @@ Partial Public Class BulkXmlImportForm
     ''' <summary>
     ''' Only the header discount is read for version 3.2. Line discounts are not summed.
     ''' </summary>
-    Private Function GetDescuento32(Comprobante As Guardata.Core.EntityObjects.cfdv3_2.Comprobante) As Decimal
+    Private Function GetDescuento32(Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As Decimal
 
         Dim tmpDescuento As Double = Comprobante.descuento
 

@@ -47,7 +47,7 @@ Namespace Forms
                                 Dim oDatagMaestra As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
                                 ' The file is loaded before the null check, so a load failure
                                 ' reaches the Catch first.
-                                Dim Pb_Comprobante As cfdv2_2.Comprobante = cfdv2_2.Comprobante.LoadFromFile(Row.Item("FullFileName"))
+                                Dim Pb_Comprobante As Facturak.EntityObjects.cfdv2_2.Comprobante = Facturak.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(Row.Item("FullFileName"))
                                 If oDatagMaestra Is Nothing Then
                                     Throw New Exception("No he podido crear el objeto gMaestraInfo")
                                 Else
@@ -102,7 +102,7 @@ Namespace Forms
                                 End If
                             ElseIf Row.Item("Version") = 3.2 Then
                                 Dim oDatagMaestra As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
-                                Dim Pb_Comprobante As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(Row.Item("FullFileName"))
+                                Dim Pb_Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(Row.Item("FullFileName"))
                                 If oDatagMaestra Is Nothing Then
                                     Throw New Exception("No he podido crear el objeto gMaestraInfo")
                                 Else

@@ -37,7 +37,7 @@ Partial Public Class ComprobanteImportForm
 
         ' The typed document is loaded from the file itself, so its taxes, concepts and payment
         ' type are read independently of the stripped text above.
-        Dim c = cfdv3_3.Comprobante.LoadFromFile(Row("FullFileName"))
+        Dim c = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(Row("FullFileName"))
 
         If maestraObj Is Nothing Then
             Throw New Exception("No he podido crear el objeto gMaestraInfo")
@@ -389,7 +389,7 @@ Partial Public Class ComprobanteImportForm
     ''' Uses the header discount. Only when it is zero are the positive concept discounts added up,
     ''' so concepts with 10, 0 and 5.5 give 15.5.
     ''' </summary>
-    Private Function GetDescuento33(ByVal Comprobante As cfdv3_3.Comprobante) As Decimal
+    Private Function GetDescuento33(ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As Decimal
         Dim descuento33 As Double = Comprobante.Descuento
 
         If descuento33 = 0 Then
@@ -403,7 +403,7 @@ Partial Public Class ComprobanteImportForm
     ''' <summary>
     ''' Version 3.2 takes the header discount as it is, without looking at concepts.
     ''' </summary>
-    Private Function GetDescuento32(ByVal Comprobante As cfdv3_2.Comprobante) As Decimal
+    Private Function GetDescuento32(ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As Decimal
         Dim descuento32 As Double = Comprobante.descuento
         Return descuento32
     End Function

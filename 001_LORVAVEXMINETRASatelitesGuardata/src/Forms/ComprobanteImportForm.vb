@@ -35,7 +35,7 @@ Partial Public Class ComprobanteImportForm
     ''' <summary>
     ''' One instance is created with the form and shared by all of its members.
     ''' </summary>
-    Private comprobante33 As New cfdv3_3.Comprobante
+    Private comprobante33 As New Facturak.EntityObjects.cfdv3_3.Comprobante
     Private ComplementoComercioExterior As List(Of CLS_ComercioExteriorInfo)
     Private gTiposDocumentosBAL As CLS_gTipoDocumentoBAL
     ''' <summary>

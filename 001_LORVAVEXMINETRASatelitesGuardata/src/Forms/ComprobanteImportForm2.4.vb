@@ -46,7 +46,7 @@ Partial Public Class ComprobanteImportForm2
                     Row("ResultMessage") = "Procesando.."
                     If Row("Version") = 2.2 Then
                         Dim gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo = Core.BusinessLayer.CLS_IoXMLBAL.CreategMaestraObject(Row, CONFIG.SystemConnectionString)
-                        Dim Comprobante As Core.EntityObjects.cfdv2_2.Comprobante = Core.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(Row("FullFileName"))
+                        Dim Comprobante As Facturak.EntityObjects.cfdv2_2.Comprobante = Facturak.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(Row("FullFileName"))
 
                         ' The file is already loaded at this point. A null master object is thrown
                         ' so that it goes through the Catch and the error folder.
@@ -104,7 +104,7 @@ Partial Public Class ComprobanteImportForm2
 
                     ElseIf Row("Version") = 3.2 Then
                         Dim gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo = Core.BusinessLayer.CLS_IoXMLBAL.CreategMaestraObject(Row, CONFIG.SystemConnectionString)
-                        Dim Comprobante As Core.EntityObjects.cfdv3_2.Comprobante = Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(Row("FullFileName"))
+                        Dim Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(Row("FullFileName"))
 
                         If gMaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
 

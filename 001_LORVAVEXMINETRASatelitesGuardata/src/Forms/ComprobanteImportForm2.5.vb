@@ -56,7 +56,7 @@ Partial Public Class ComprobanteImportForm2
             Dim uuid As String = GmaestraInfo.uuid
             ' This reads the original file, not the cleaned string, so complements and concept
             ' discounts are still available.
-            Dim _3_3 As cfdv3_3.Comprobante = cfdv3_3.Comprobante.LoadFromFile(CType(Row!FullFileName, String))
+            Dim _3_3 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CType(Row!FullFileName, String))
 
 
             If GmaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
@@ -504,7 +504,7 @@ Partial Public Class ComprobanteImportForm2
 
     End Sub
 
-    Private Function GetDescuento33(Comprobante As Core.EntityObjects.cfdv3_3.Comprobante) As Decimal
+    Private Function GetDescuento33(Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As Decimal
 
         ' Header Descuento wins when it is non-zero. Otherwise positive concept discounts are
         ' summed. For example, concept discounts of 50, -10 and 20 give 70.
@@ -521,7 +521,7 @@ Partial Public Class ComprobanteImportForm2
 
     End Function
 
-    Private Function GetDescuento32(Comprobante As cfdv3_2.Comprobante) As Decimal
+    Private Function GetDescuento32(Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As Decimal
 
         ' Version 3.2 uses only the header discount, and a zero there returns 0.
         Dim Total As Double = Comprobante.descuento

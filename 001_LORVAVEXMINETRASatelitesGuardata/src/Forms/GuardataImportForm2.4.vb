@@ -98,7 +98,7 @@ Partial Public Class GuardataImportForm2
                     ElseIf Row("Version") = 3.2 Then
 
                         Dim gMaestraInfoV2 As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
-                        Dim CfdiParseadoV3 As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(CType(Row("FullFileName"), String))
+                        Dim CfdiParseadoV3 As Facturak.EntityObjects.cfdv3_2.Comprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(CType(Row("FullFileName"), String))
                         If gMaestraInfoV2 Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
 
                         'Descuento total del XML

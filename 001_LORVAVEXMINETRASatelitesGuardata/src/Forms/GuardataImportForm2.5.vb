@@ -51,8 +51,8 @@ Namespace Forms
 
             gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
             TempUUID = gMaestraInfo.uuid
-            Dim Comprobante As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante
-            Comprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CType(Row("FullFileName"), String))
+            Dim Comprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante
+            Comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CType(Row("FullFileName"), String))
 
             If gMaestraInfo Is Nothing Then
                 Throw New Exception("No he podido crear el objeto gMaestraInfo")
@@ -531,7 +531,7 @@ Namespace Forms
         ''' Uses the header discount. When it is zero, sums only the positive concept discounts,
         ''' e.g. header 0 and concepts 10, 0, 5.5 give 15.5.
         ''' </summary>
-        Private Function GetDescuento33(ByVal Comprobante As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante) As Decimal
+        Private Function GetDescuento33(ByVal Comprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante) As Decimal
             Dim descuento As Double = CDbl(Comprobante.Descuento)
 
             If descuento = 0 Then
@@ -546,7 +546,7 @@ Namespace Forms
         ''' <summary>
         ''' Version 3.2 uses only the header discount, with no fallback to the concepts.
         ''' </summary>
-        Private Function GetDescuento32(ByVal Comprobante As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante) As Decimal
+        Private Function GetDescuento32(ByVal Comprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante) As Decimal
             Dim descuento As Double = CDbl(Comprobante.descuento)
 
             Return CDec(descuento)

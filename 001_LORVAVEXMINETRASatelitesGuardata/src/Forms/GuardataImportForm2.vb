@@ -50,7 +50,7 @@ Partial Public Class GuardataImportForm2
     ''' reachable through the imported DefaultBooks.cfdv3_3 namespace. The field initializer runs
     ''' before InitializeComponent, so this instance already exists when the designer code runs.
     ''' </summary>
-    Private comprobante33 As New Core.EntityObjects.cfdv3_3.Comprobante
+    Private comprobante33 As New Facturak.EntityObjects.cfdv3_3.Comprobante
     Private ComplementoComercioExterior As List(Of CLS_ComercioExteriorInfo)
     Private NewPATH As String
     Private ServerConfigInfo As CLS_ExternalTable_InfoServerConfig

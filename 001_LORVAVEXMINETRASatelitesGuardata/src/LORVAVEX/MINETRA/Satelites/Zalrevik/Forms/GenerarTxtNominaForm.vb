@@ -1,8 +1,8 @@
 Imports LORVAVEX.MINETRA.Satelites.Guardata
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
-Imports LORVAVEX.MINETRA.Satelites.Zalrevik.Core.BusinessLayer
-Imports LORVAVEX.MINETRA.Satelites.Zalrevik.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
+Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 Imports System.IO
 Imports System.IO.Path
 Imports System.Xml
@@ -102,8 +102,8 @@ Public Class GenerarTxtNominaForm
             ' message but still counted in the progress.
             Try
                 If oSATBal.IsValid(ofile_) Then
-                    Dim oComprobante As New cfdv3_3.Comprobante
-                    Dim oBadComprobante As New cfdv3_2.Comprobante
+                    Dim oComprobante As New Facturak.EntityObjects.cfdv3_3.Comprobante
+                    Dim oBadComprobante As New Facturak.EntityObjects.cfdv3_2.Comprobante
 
                     oMaestraInfo.XML = oSATBal.ReadTextFile(ofile_, Nothing)
                     Dim oComprobanteInfo As New CLS_gComprobanteInfo
@@ -111,15 +111,15 @@ Public Class GenerarTxtNominaForm
                     Dim strVersion As String = GetVersionComprobante(oMaestraInfo.XML)
                     ' Any version other than "3.3" is loaded as a 3.2 document.
                     If strVersion = "3.3" Then
-                        oComprobante = cfdv3_3.Comprobante.LoadFromFile(ofile_)
+                        oComprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(ofile_)
                         oMaestraInfo.Origen = oSATBal.GetComprobanteOrigen3_3(oComprobante)
                     Else
-                        oBadComprobante = cfdv3_2.Comprobante.LoadFromFile(ofile_)
+                        oBadComprobante = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(ofile_)
                         oMaestraInfo.Origen = oSATBal.GetComprobanteOrigen(oBadComprobante)
                     End If
 
                     Dim oReciboBAL As New CLS_ReciboBAL
-                    Dim oCfdv32 As New cfdv3_2.Comprobante
+                    Dim oCfdv32 As New Facturak.EntityObjects.cfdv3_2.Comprobante
                     Dim oNomina As New List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)
                     Dim oNom As New CFDLib.Entities.NominaEntity
 
@@ -130,16 +130,16 @@ Public Class GenerarTxtNominaForm
                             ' A 3.3 document is copied into a 3.2 object so that both versions
                             ' reach the line writer in the same shape. The address fields are
                             ' blanked because 3.3 supplies none to copy.
-                            oCfdv32.Complemento = New cfdv3_2.ComprobanteComplemento
+                            oCfdv32.Complemento = New Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento
                             oCfdv32.Complemento.Any = oComprobante.Complemento.Any
 
-                            oCfdv32.Emisor = New cfdv3_2.ComprobanteEmisor
+                            oCfdv32.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor
                             oCfdv32.Emisor.rfc = oComprobante.Emisor.Rfc
                             oCfdv32.Emisor.nombre = oComprobante.Emisor.Nombre
-                            oCfdv32.Receptor = New cfdv3_2.ComprobanteReceptor
+                            oCfdv32.Receptor = New Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor
                             oCfdv32.Receptor.rfc = oComprobante.Receptor.Rfc
                             oCfdv32.Receptor.nombre = oComprobante.Receptor.Nombre
-                            oCfdv32.Receptor.Domicilio = New cfdv3_2.t_Ubicacion
+                            oCfdv32.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion
                             oCfdv32.Receptor.Domicilio.calle = ""
                             oCfdv32.Receptor.Domicilio.noExterior = ""
                             oCfdv32.Receptor.Domicilio.noInterior = ""
@@ -159,9 +159,9 @@ Public Class GenerarTxtNominaForm
                             oCfdv32.formaDePago = oComprobante.FormaPago
                             oCfdv32.subTotal = oComprobante.SubTotal
                             oCfdv32.total = oComprobante.Total
-                            oCfdv32.Conceptos = New List(Of cfdv3_2.ComprobanteConcepto)
-                            For Each oConcepto As cfdv3_3.ComprobanteConcepto In oComprobante.Conceptos
-                                Dim oComConcepto As New cfdv3_2.ComprobanteConcepto
+                            oCfdv32.Conceptos = New List(Of Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto)
+                            For Each oConcepto As Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto In oComprobante.Conceptos
+                                Dim oComConcepto As New Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto
                                 oComConcepto.cantidad = oConcepto.Cantidad
                                 oComConcepto.descripcion = oConcepto.Descripcion
                                 oComConcepto.importe = oConcepto.Importe

@@ -4,8 +4,8 @@ Imports System.Threading
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.GeneralLibrary
-Imports LORVAVEX.MINETRA.Satelites.Zalrevik.Core.BusinessLayer
-Imports LORVAVEX.MINETRA.Satelites.Zalrevik.Core.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
+Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 #End Region
 
 Namespace Global.LORVAVEX.MINETRA.Satelites.Zalrevik.Forms
