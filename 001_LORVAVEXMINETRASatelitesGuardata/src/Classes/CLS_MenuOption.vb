@@ -646,7 +646,7 @@ Public Class CLS_MenuOption
         Dim objBitacora As New CLS_BitacoraBAL
         Dim objBitacoraInfo As CLS_SubsetInfo = objBitacora.GetOrCreateBitacoraSubset(0)
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         ' The process list is loaded only when it is missing, so a subset that already carries
         ' processes keeps them.
         If objBitacoraInfo.Processes Is Nothing Then
@@ -663,7 +663,7 @@ Public Class CLS_MenuOption
         Dim objAdditionalBak As New eClient
         Dim objSubset As CLS_SubsetInfo = objAdditionalBak.GetOrCreateDefaultSubset
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If
@@ -678,7 +678,7 @@ Public Class CLS_MenuOption
         Dim objAdditionalBak As New eSupplier
         Dim objSubset As CLS_SubsetInfo = objAdditionalBak.GetOrCreateDefaultSubset
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If
@@ -693,7 +693,7 @@ Public Class CLS_MenuOption
         Dim objAdditionalBak As New eProduct
         Dim objSubset As CLS_SubsetInfo = objAdditionalBak.GetOrCreateDefaultSubset
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If
@@ -707,7 +707,7 @@ Public Class CLS_MenuOption
         Dim objAdditionalBak As New eProductSupplier
         Dim objSubset As CLS_SubsetInfo = objAdditionalBak.GetOrCreateDefaultSubset
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If
@@ -722,7 +722,7 @@ Public Class CLS_MenuOption
         Dim objAdditionalBak As New eTrabajador
         Dim objSubset As CLS_SubsetInfo = objAdditionalBak.GetOrCreateDefaultSubset
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If
@@ -737,7 +737,7 @@ Public Class CLS_MenuOption
         Dim objAdditionalBak As New eProductTrabajador
         Dim objSubset As CLS_SubsetInfo = objAdditionalBak.GetOrCreateDefaultSubset
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If
@@ -1300,7 +1300,7 @@ Public Class CLS_MenuOption
         ' customer payments.
         Dim objSubset As CLS_SubsetInfo = objRecepcionPagosBAL.GetOrCreateSubsetGenericPagosProveedoresClientes(0, "Proveedores")
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If
@@ -1313,7 +1313,7 @@ Public Class CLS_MenuOption
         Dim objRecepcionPagosBAL As New CLS_RecepcionPagosBAL
         Dim objSubset As CLS_SubsetInfo = objRecepcionPagosBAL.GetOrCreateSubsetGenericPagosProveedoresClientes(0, "Clientes")
 
-        Dim objBALSubset As New CLS_SubSet
+        Dim objBALSubset As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
         If objSubset.Processes Is Nothing Then
             objSubset.Processes = objBALSubset.GetSubsetProcessList(objSubset.Id)
         End If

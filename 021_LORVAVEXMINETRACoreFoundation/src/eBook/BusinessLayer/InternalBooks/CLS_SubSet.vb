@@ -34,6 +34,23 @@ Namespace eBook.BusinessLayer.InternalBooks
             End Using
         End Function
 
+        ''' <summary>The subset of this Id, or Nothing.</summary>
+        Public Function GetSubSetConfiguration(ByVal Id As Integer) As CLS_SubsetInfo
+            Using conn As New SqlConnection(ConnectionString), cmd As New SqlCommand("SELECT Code FROM SubSets WHERE Id = @Id", conn)
+                cmd.Parameters.AddWithValue("@Id", Id)
+                conn.Open()
+                Dim code As Object = cmd.ExecuteScalar()
+                If code Is Nothing OrElse IsDBNull(code) Then Return Nothing
+                Return GetSubSetConfiguration(CStr(code))
+            End Using
+        End Function
+
+        ''' <summary>The processes the subset of this Id can start (none when there is no such subset).</summary>
+        Public Function GetSubsetProcessList(ByVal Id As Integer) As List(Of CLS_SubsetProcessInfo)
+            Dim info As CLS_SubsetInfo = GetSubSetConfiguration(Id)
+            Return If(info Is Nothing OrElse info.Processes Is Nothing, New List(Of CLS_SubsetProcessInfo), info.Processes)
+        End Function
+
         ''' <summary>Stores the subset under its code (new or replaced) and returns its id.</summary>
         Public Function Save(ByVal Info As CLS_SubsetInfo) As Integer
             Dim config As New StringWriter()
