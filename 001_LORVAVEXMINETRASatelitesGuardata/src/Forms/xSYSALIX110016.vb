@@ -1,17 +1,16 @@
 Namespace Forms
 ''' <summary>
 ''' The cancellation of documents by the UUIDs of a TXT file (option GJW), for the branch
-''' SucursalParam. Its layout and process are not in the repository: the window opens empty.
+''' SucursalParam. Its layout and process are not in the repository.
 ''' </summary>
 Public Class xSYSALIX110016
-    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+    Inherits OptionWindow
 
     ''' <summary>The branch whose documents are cancelled.</summary>
     Public Property SucursalParam As String
 
     Public Sub New()
-        Text = "Cancelación por UUID desde TXT"
-        Name = "xSYSALIX110016"
+        MyBase.New("xSYSALIX110016", "Cancelación por UUID desde TXT")
     End Sub
 
 End Class

@@ -1,14 +1,12 @@
 Namespace Forms
 ''' <summary>
-''' The window of option GKA, beside the database connection xSYSALIX460010. Its content is not in
-''' the repository: the window opens empty.
+''' The window of option GKA, beside the database connection xSYSALIX460010.
 ''' </summary>
 Public Class xSYSALIX460011
-    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+    Inherits OptionWindow
 
     Public Sub New()
-        Text = "xSYSALIX460011"
-        Name = "xSYSALIX460011"
+        MyBase.New("xSYSALIX460011", "xSYSALIX460011")
     End Sub
 
 End Class

@@ -1,13 +1,12 @@
 Namespace Forms
 ''' <summary>
-''' The window of option GKB. Its content is not in the repository: the window opens empty.
+''' The window of option GKB.
 ''' </summary>
 Public Class xSYSALIX470010
-    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+    Inherits OptionWindow
 
     Public Sub New()
-        Text = "xSYSALIX470010"
-        Name = "xSYSALIX470010"
+        MyBase.New("xSYSALIX470010", "xSYSALIX470010")
     End Sub
 
 End Class

@@ -1,13 +1,12 @@
 Namespace Forms.DIOT
 ''' <summary>
-''' The DIOT window of option GJT. Its content is not in the repository: the window opens empty.
+''' The DIOT window of option GJT.
 ''' </summary>
 Public Class xGDP110010
-    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+    Inherits OptionWindow
 
     Public Sub New()
-        Text = "DIOT"
-        Name = "xGDP110010"
+        MyBase.New("xGDP110010", "DIOT")
     End Sub
 
 End Class

@@ -1,14 +1,12 @@
 Namespace Forms.DIOT
 ''' <summary>
-''' The multi-company DIOT of option GJV. Its content is not in the repository: the window opens
-''' empty.
+''' The multi-company DIOT of option GJV.
 ''' </summary>
 Public Class xSYSALIX470010
-    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+    Inherits OptionWindow
 
     Public Sub New()
-        Text = "DIOT Multiempresa"
-        Name = "xSYSALIX470010"
+        MyBase.New("xSYSALIX470010", "DIOT Multiempresa")
     End Sub
 
 End Class
