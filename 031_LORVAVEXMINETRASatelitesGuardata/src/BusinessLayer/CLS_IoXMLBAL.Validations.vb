@@ -95,7 +95,7 @@ Namespace BusinessLayer
                 ' The run dates are set only when the log object is created here. A log passed in
                 ' keeps its own dates.
                 If BitacoraInfo Is Nothing Then
-                    BitacoraInfo = New EntityObjects.Multiempresa.CLS_BitacoraMultiempresa_Info
+                    BitacoraInfo = New Facturak.Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info
                     BitacoraInfo.FechaEjecucion = Date.Now
                     BitacoraInfo.FechaInicio = Date.Now
                     BitacoraInfo.FechaFin = Date.Now
@@ -106,7 +106,7 @@ Namespace BusinessLayer
                 BitacoraInfo.NumBuscados += DicFiles.Count
 
                 If BitacoraDetails Is Nothing Then
-                    BitacoraDetails = New List(Of EntityObjects.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo)
+                    BitacoraDetails = New List(Of Facturak.Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo)
                 End If
 
                 If (DicFiles IsNot Nothing AndAlso DicFiles.Count > 0) Then
@@ -243,7 +243,7 @@ Namespace BusinessLayer
                                 For Each drRow As DataRow In dtStatus.Rows
 
                                     Dim msgError As String = String.Empty
-                                    Dim iImport As New EntityObjects.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo
+                                    Dim iImport As New Facturak.Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo
                                     Try
 
 
@@ -423,12 +423,12 @@ Namespace BusinessLayer
                                                 ' address is empty text.
                                                 If VERSION = "3.3" Then
 
-                                                    cfdiComprobante.Complemento = New EntityObjects.cfdv3_2.ComprobanteComplemento()
+                                                    cfdiComprobante.Complemento = New Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento()
                                                     cfdiComprobante.Complemento.Any = cfdi3_3xml.Complemento.Any
                                                     cfdiComprobante.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor()
                                                     cfdiComprobante.Emisor.rfc = cfdi3_3xml.Emisor.Rfc
                                                     cfdiComprobante.Emisor.nombre = cfdi3_3xml.Emisor.Nombre
-                                                    cfdiComprobante.Receptor = New EntityObjects.cfdv3_2.ComprobanteReceptor()
+                                                    cfdiComprobante.Receptor = New Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor()
                                                     cfdiComprobante.Receptor.rfc = cfdi3_3xml.Receptor.Rfc
                                                     cfdiComprobante.Receptor.nombre = cfdi3_3xml.Receptor.Nombre
                                                     cfdiComprobante.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion()
@@ -451,9 +451,9 @@ Namespace BusinessLayer
                                                     cfdiComprobante.formaDePago = cfdi3_3xml.FormaPago
                                                     cfdiComprobante.subTotal = cfdi3_3xml.SubTotal
                                                     cfdiComprobante.total = cfdi3_3xml.Total
-                                                    cfdiComprobante.Conceptos = New List(Of EntityObjects.cfdv3_2.ComprobanteConcepto)
+                                                    cfdiComprobante.Conceptos = New List(Of Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto)
                                                     For Each c In cfdi3_3xml.Conceptos
-                                                        Dim nc As New EntityObjects.cfdv3_2.ComprobanteConcepto()
+                                                        Dim nc As New Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto()
                                                         nc.cantidad = c.Cantidad
                                                         nc.descripcion = c.Descripcion
                                                         nc.importe = c.Importe

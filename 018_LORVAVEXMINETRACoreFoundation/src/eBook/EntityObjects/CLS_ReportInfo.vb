@@ -38,16 +38,25 @@ Public Class CLS_ReportInfo
         ReportesInternos
         ''' <summary>A report of the records an SQL statement selects.</summary>
         Records
-        ''' <summary>A report laid out by a Crystal Reports file kept with it.</summary>
-        Crystal = 4
-        ''' <summary>Guardata's names: a report without a kind of its own is a user's; the SQL, script,
-        ''' stored-procedure, CTE and horizontal (pivoted) reports all show the records their SQL selects.</summary>
+        ' Members the callers name that this enumeration lacked.
+        AdHoc
+        eReportFromSQL
+        Interno
+        MainReport
+        Query
+        SQL
+        SQLQuery
+        SqlStatement
+        Standard
+        Table
+        ''' <summary>Guardata's names: a report laid out by a Crystal Reports file kept with it; the script,
+        ''' stored-procedure, CTE and horizontal (pivoted) reports; a report without a kind of its own is a user's.</summary>
+        Crystal
+        _Script
+        Store_Procedure
+        CTE
+        Horizontal
         none = ReportesDeUsuario
-        SQL = Records
-        _Script = Records
-        Store_Procedure = Records
-        CTE = Records
-        Horizontal = Records
     End Enum
 
     Public Property Id As Integer

@@ -25,6 +25,12 @@ Namespace eBook.EntityObjects.InternalBooks
             CLS_iBookManager
             frmDashboard
             RelacionB
+            ' Members the callers name that this enumeration lacked.
+            CONSPAGOS
+            CONSTANCIAS
+            DocumentBooks
+            Polizas
+            SubSet
         End Enum
 
         ''' <summary>
@@ -45,6 +51,11 @@ Namespace eBook.EntityObjects.InternalBooks
             CmdProcedimientos
             btnDashBoardsSAT
             Pagos
+            ' Members the callers name that this enumeration lacked.
+            Documentos
+            Screen
+            SubLibro
+            Subsets
         End Enum
 
         ''' <summary>
@@ -60,8 +71,16 @@ Namespace eBook.EntityObjects.InternalBooks
             ''' <summary>An outside program, as the satellites name it.</summary>
             ExternalProgramExe = Exe
             Program = Exe
-            ''' <summary>A report of the books (an element of Minetra), as Guardata names it.</summary>
-            ReportGenerator = ElementoDeMinetra
+            ' Members the callers name that this enumeration lacked.
+            Executable
+            Execute_Package
+            Generic
+            Interno
+            Minetra
+            [Option]
+            Reporte
+            ''' <summary>A report of the books, as Guardata names it.</summary>
+            ReportGenerator = Reporte
         End Enum
 
 #Region "Campos - Constantes"

@@ -12,8 +12,15 @@ Namespace eBook.EntityObjects.InternalBooks
             FomratoCrystalReports = 0
             Reporte = 1
             Bitacora = 2
+            ' Members the callers name that this enumeration lacked.
+            Book = 3
+            eTable = 4
+            GuardataView = 5
+            Interno = 6
+            Report = 7
+            View = 8
             ''' <summary>A subset over a book's template view (its header fields as columns).</summary>
-            BookTemplateView = 3
+            BookTemplateView = 9
         End Enum
 
         ''' <summary>Whether a file is generated from the subset.</summary>
