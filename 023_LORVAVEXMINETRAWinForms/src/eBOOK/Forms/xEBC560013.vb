@@ -66,14 +66,16 @@ Namespace eBOOK.Forms
         End Sub
 
         ''' <summary>
-        ''' The rows of a source: the documents of the book SourceId for a log book or a book's view,
-        ''' else the rows of the report SourceId for the answers given.
+        ''' The rows of a source: the documents of the book SourceId (a log book or a book), or of the
+        ''' book of the view SourceId; else the rows of the report SourceId for the answers given.
         ''' </summary>
         Private Function SourceRows(ByVal SourceType As CLS_SubsetInfo.eSubSetSourceType, ByVal SourceId As Integer) As DataTable
             Dim ConnectionString As String = LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString
             Select Case SourceType
-                Case CLS_SubsetInfo.eSubSetSourceType.Bitacora, CLS_SubsetInfo.eSubSetSourceType.BookTemplateView
-                    Dim TableName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(New CLS_Book().GetBookName(SourceId))
+                Case CLS_SubsetInfo.eSubSetSourceType.Bitacora, CLS_SubsetInfo.eSubSetSourceType.Book,
+                     CLS_SubsetInfo.eSubSetSourceType.View, CLS_SubsetInfo.eSubSetSourceType.GuardataView, CLS_SubsetInfo.eSubSetSourceType.BookTemplateView
+                    Dim BookId As Integer = If(SourceType = CLS_SubsetInfo.eSubSetSourceType.Bitacora OrElse SourceType = CLS_SubsetInfo.eSubSetSourceType.Book, SourceId, New CLS_Template(SourceId).BookId)
+                    Dim TableName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(New CLS_Book().GetBookName(BookId))
                     Return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM [{0}]", TableName), ConnectionString)
                 Case Else
                     Dim Reports As New CLS_ReportBAL
