@@ -34,7 +34,7 @@ Public Class xSYSALIX390010
     Private Sub xSYSALIX390010_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Only the administrator login compared here can add, modify or delete connections. Import
         ' and Test stay enabled for every user.
-        If [GLOBAL].gUsuario.Login <> "LORVAVEX" Then
+        If LORVAVEX.EVRERA.[GLOBAL].gUsuario.Login <> "LORVAVEX" Then
 
             Me.EliminarBarButtonItem.Enabled = False
             Me.ModificarBarButtonItem.Enabled = False
