@@ -1,7 +1,7 @@
 Imports Bus = LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
-Imports Ent = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
+Imports Ent = LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports DevExpress.XtraEditors
-Imports MinetraGlobal = LORVAVEX.EVRERA.GLOBAL.CONFIG
+Imports MinetraGlobal = LORVAVEX.EVRERA.GLOBAL
 Imports LORVAVEX.MINETRA.WinForms.Common
 Imports DevExpress.XtraSplashScreen
 Imports LORVAVEX.MINETRA.WinForms
@@ -149,13 +149,13 @@ Public Class TestFenreVik
                     ' license project of each entry's Id_Proyecto. Otherwise the single global
                     ' book connection is used.
                     If MultiEmpresa <> 0 Then
-                        Dim ChkLicBAL As New Chk_Net.BusinessLayer.CLS_LicenseServiceProxy
+                        Dim ChkLicBAL As New CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy
 
                         ' The project lookup below goes through the license service, so the
                         ' service is activated first.
                         ChkLicBAL.LicenseServiceActive()
 
-                        Dim ChkProjInfo As New CHK_NET.EntityObjects.CLS_ProjectInfo
+                        Dim ChkProjInfo As New CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo
 
                         ChkProjInfo = ChkLicBAL.GetProject(dbConf.Id_Proyecto)
 
@@ -169,7 +169,7 @@ Public Class TestFenreVik
 
                         cnStr_Ebook = dbBAL.GetConnectionString(dbInfo)
                     Else
-                        cnStr_Ebook = MinetraGlobal.CONN_STRING_BOOK
+                        cnStr_Ebook = MinetraGlobal.CONFIG.CONN_STRING_BOOK
                     End If
 
                     Dim oBookInfo As New eBook.BusinessLayer.CLS_Book

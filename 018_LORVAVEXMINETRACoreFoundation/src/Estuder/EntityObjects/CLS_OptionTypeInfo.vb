@@ -37,6 +37,8 @@ Public Class CLS_OptionTypeInfo
         ReportesIB
         ''' <summary>A dashboard.</summary>
         Dash
+        ''' <summary>A report of the books, as Guardata names it.</summary>
+        ReporteLibreria = Reporte
     End Enum
 
 

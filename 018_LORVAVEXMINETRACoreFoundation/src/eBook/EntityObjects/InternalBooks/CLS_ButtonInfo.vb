@@ -79,6 +79,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Minetra
             [Option]
             Reporte
+            ''' <summary>A report of the books, as Guardata names it.</summary>
+            ReportGenerator = Reporte
         End Enum
 
 #Region "Campos - Constantes"
