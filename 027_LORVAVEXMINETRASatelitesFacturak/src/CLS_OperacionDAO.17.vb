@@ -62,7 +62,7 @@ Partial Public Class CLS_OperacionDAO
             Else
                 SeriesComprobntes = DAOSerie.GetSeriesComprobantes()
             End If
-            Dim DALSerie As New CoreFoundation.eBook.DataLayer.Facturak.CLS_SerieDAL()
+            Dim DALSerie As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_SerieDAO()
             Dim PAGSeries = DALSerie.GetSeriesPAG()
 
             Dim SQL As String = String.Empty
@@ -165,7 +165,7 @@ Partial Public Class CLS_OperacionDAO
             Else
                 SeriesComprobntes = DAOSerie.GetSeriesComprobantes()
             End If
-            Dim DALSerie As New CoreFoundation.eBook.DataLayer.Facturak.CLS_SerieDAL()
+            Dim DALSerie As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_SerieDAO()
             Dim PAGSeries = DALSerie.GetSeriesPAG()
 
             Dim SQL As String = String.Empty

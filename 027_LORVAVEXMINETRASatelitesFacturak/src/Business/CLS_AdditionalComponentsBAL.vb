@@ -93,7 +93,7 @@ Partial Public Class CLS_AdditionalComponentsBAL
     ''' </summary>
     Public Sub FillAdditionalBooks(Origen As String, xmlPath As String, Optional AutoImport As List(Of Boolean) = Nothing)
 
-        Dim conf As New CLS_GeneralConfigBAL()
+        Dim conf As New Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL()
         conf.ConnectionString = ConnectionString
 
         Dim generalConfig As New CLS_GeneralConfigInfo()

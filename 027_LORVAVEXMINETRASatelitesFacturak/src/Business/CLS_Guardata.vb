@@ -139,7 +139,7 @@ Namespace Business
             Dim oBP As New CLS_gOrigen
             BookList.Add(oBP.GetBookStructure(m_AssemblyName))
 
-            Dim GCBAL As New CLS_GeneralConfigBAL
+            Dim GCBAL As New Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL
             BookList.Add(GCBAL.GetBookStructure(m_AssemblyName))
 
             Dim FilesBp As New CLS_FilesAttachedBAL
@@ -492,7 +492,7 @@ Namespace Business
             OrigenBAL.FillDefaulDataBase()
             Dim TipoComprobanteBAL As New CLS_gTipoComprobante
             TipoComprobanteBAL.FillDefaulDataBase()
-            Dim GeneralConfigBAL As New CLS_GeneralConfigBAL
+            Dim GeneralConfigBAL As New Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL
             GeneralConfigBAL.FillDefaulDataBase()
             Dim AgrupacionesBAL As New CLS_AgrupacionesBAL
             AgrupacionesBAL.FillDefaulDataBase()

@@ -74,19 +74,22 @@ Namespace eBook.EntityObjects
             ''' <summary>A closed book, as the satellites create theirs: an inactive one.</summary>
             Closed = Inactive
             ' Members the callers name that this enumeration lacked.
-            ABIERTO_DIGITALIZACION
-            Activo
+            ' Other names of an active book.
+            Activo = Active
+            Normal = Active
+            Open = Active
+            Published = Active
+            Producccion = Active
+            vgActive = Active
+            ' Other names of an inactive book.
+            Inactivo = Inactive
+            Disables = Inactive
+            ABIERTO_DIGITALIZACION = 2
             Desarrollo
-            Disables
             Draft
             Hidden
             Imprimiendo
-            Inactivo
-            Normal
-            Open
-            Producccion
-            Published
-            vgActive
+            Libro_Registrado
         End Enum
 
         Public Property Id As Integer

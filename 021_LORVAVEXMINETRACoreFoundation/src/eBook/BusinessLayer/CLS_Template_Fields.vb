@@ -14,6 +14,26 @@ Namespace eBook.BusinessLayer
             Numero = 3
         End Enum
 
+        ' The field types and the header section under the names the satellites' templates give them
+        ' (the values the engine stores: TEXTO, CLAVE, NUMERO, FECHA, CHECK).
+        Public Const TYPE_String As String = "TEXTO"
+        Public Const TYPE_AbreviatedString As String = "CLAVE"
+        Public Const DATA_TEXTO As String = "TEXTO"
+        Public Const DATA_ENTERO As String = "NUMERO"
+        Public Const SECTION_Edit_or_Filter As Char = "E"c
+
+        Public NotInheritable Class eFieldType
+            Public Const Caracter As String = "TEXTO"
+            Public Const [String] As String = "TEXTO"
+            Public Const [Integer] As String = "NUMERO"
+            Public Const DATETIME As String = "FECHA"
+            Public Const Logico As String = eBOOK.DataLayer.Functions.Constant_FieldCheck
+        End Class
+
+        Public NotInheritable Class FieldTypes
+            Public Const Texto As String = "TEXTO"
+        End Class
+
         Private _helpData As CLS_TabEstInfo
 
         Sub New()

@@ -818,7 +818,7 @@ Public Class CLS_GalbedexOnQBAL
 
                 Dim sucursal = New CLS_SurcursalInfo
 
-                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL With {.ConnectionString = ConnectionString}
+                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL With {.ConnectionString = ConnectionString}
 
                 sucursal = sucursalbal.GetSucursal(1)
                 prefactura.BookId = series.BookId
@@ -936,7 +936,7 @@ Public Class CLS_GalbedexOnQBAL
 
                 Dim sucursal = New CLS_SurcursalInfo
 
-                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL
+                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL
 
                 sucursal = sucursalbal.GetSucursal(1)
                 prefactura.BookId = series.BookId
@@ -1435,7 +1435,7 @@ Public Class CLS_GalbedexOnQBAL
 
         Dim sucursal As New CLS_SurcursalInfo
 
-        Dim sucursalbal As New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL
+        Dim sucursalbal As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL
 
         sucursal = sucursalbal.GetSucursal(1)
         prefactura.BookId = series.BookId
@@ -1842,7 +1842,7 @@ Public Class CLS_GalbedexOnQBAL
                 prefactura.Serie = series
 
                 Dim sucursal = New CLS_SurcursalInfo
-                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL With {.ConnectionString = Me.ConnectionString}
+                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL With {.ConnectionString = Me.ConnectionString}
 
                 sucursal = sucursalbal.GetSucursal(1)
                 prefactura.BookId = series.BookId

@@ -248,7 +248,7 @@ Partial Public Class CLS_ContabilizaBAL
         Try
             Dim PolizaSaldoInfo As DefaultBooks.CLS_PolizaInfo
             Dim rowDocRelac As DataRow
-            Dim mCtrl_DocBAL As New CoreFoundation.eBook.BusinessLayer.Facturak.CLS_ComprobanteBAL
+            Dim mCtrl_DocBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL
             Dim dtPolInfo As New DataTable
             Dim mPolInfoColection As New List(Of DefaultBooks.CLS_PolizaInfo)
 
@@ -365,7 +365,7 @@ Partial Public Class CLS_ContabilizaBAL
                     ' The reference is the folio of the document named by UUIDRef. It falls back
                     ' to NumDocumento when UUIDRef is null or no folio is found for it.
                     If Not IsDBNull(rowFactura("UUIDRef")) Then
-                        Dim mControl As New CoreFoundation.eBook.BusinessLayer.Facturak.CLS_ComprobanteBAL
+                        Dim mControl As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL
                         Dim mFolioxUUID As String = mControl.GetFolioxUUID(rowFactura("UUIDRef").ToString.Trim)
                         If Not String.IsNullOrEmpty(mFolioxUUID) Then
                             .NumReferencia = mFolioxUUID

@@ -183,7 +183,7 @@ Public Class CLS_eFacturacion
             ' empty string. That means the "CxC" satellite is installed and active and the lookup
             ' did not fail.
             If String.IsNullOrEmpty(GetSatelliteAlert("CxC")) Then
-                Dim cuentaPagoBAL As New CoreFoundation.eBook.BusinessLayer.Facturak.CLS_CuentaPagoBAL
+                Dim cuentaPagoBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos.CLS_CuentaPagoBAL
                 cuentaPagoBAL.GetDefaultData()
             End If
 
@@ -614,7 +614,7 @@ Public Class CLS_eFacturacion
             ' ----------Account Payable------------------------
             ' --------------------------------------------------
 
-            Books.Add((New CoreFoundation.eBook.BusinessLayer.Facturak.CLS_CuentaPagoBAL).GetBookStructure(_AssemblyName))
+            Books.Add((New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos.CLS_CuentaPagoBAL).GetBookStructure(_AssemblyName))
             Dim foliosBAL As New CLS_FoliosControlBAL
             Books.Add(foliosBAL.GetBookStructure(_AssemblyName))
 

@@ -323,8 +323,25 @@ Namespace eBook.EntityObjects.Facturak
 #End Region
 
 
+        ' Guardata's project and automatic sending under the names Facturak's code gives them.
         Public Property IdGuardataProject As Integer
+            Get
+                Return IdZalrevikProject
+            End Get
+            Set(value As Integer)
+                IdZalrevikProject = value
+            End Set
+        End Property
+
         Public Property IsAutomaticSending2Guardata As Boolean
+            Get
+                Return IsAutomaticSending2Zalrevik
+            End Get
+            Set(value As Boolean)
+                IsAutomaticSending2Zalrevik = value
+            End Set
+        End Property
+
         Public Property EstadoDeCuentaCombustible As Boolean
     End Class
 End Namespace

@@ -5,10 +5,11 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 
 Namespace eBook.BusinessLayer.DefaultBooks
     ''' <summary>
-    ''' The structure of a default book whose fields are all header text fields: the book (its header
+    ''' The structure of a default book whose fields are all header fields: the book (its header
     ''' table named as the book), and its template with the fields stacked 20 apart in tab order.
+    ''' The satellites build their own books' structures through it too.
     ''' </summary>
-    Friend Module DefaultBookStructure
+    Public Module DefaultBookStructure
         ''' <summary>The fields of the clients' and the suppliers' books (both name them alike).</summary>
         Friend ReadOnly PartyFields As (Name As String, Caption As String, Length As Integer, Mandatory As Boolean)() = {
             (CLS_SupplierInfo.FieldName.Clave, "Clave", 20, True),
@@ -44,6 +45,13 @@ Namespace eBook.BusinessLayer.DefaultBooks
 
         Friend Function Build(ByVal AssemblyName As String, ByVal BookName As String, ByVal Description As String, ByVal Version As String,
                               ByVal Folder As String, ByVal Fields As (Name As String, Caption As String, Length As Integer, Mandatory As Boolean)()) As CLS_BookStructure
+            Return Build(AssemblyName, BookName, Description, Version, Folder,
+                         Fields.Select(Function(f) (f.Name, f.Caption, CLS_InternalBook.m_FDString, f.Length, f.Mandatory)).ToArray())
+        End Function
+
+        ''' <summary>The same, with each field's type (TEXTO, NUMERO, FECHA, CLAVE, CHECK).</summary>
+        Public Function Build(ByVal AssemblyName As String, ByVal BookName As String, ByVal Description As String, ByVal Version As String,
+                              ByVal Folder As String, ByVal Fields As (Name As String, Caption As String, FieldType As String, Length As Integer, Mandatory As Boolean)()) As CLS_BookStructure
             Dim BookData As New CLS_BookInfo With {
                 .ActualFolio = 1,
                 .InitialFolio = 1,
@@ -59,7 +67,7 @@ Namespace eBook.BusinessLayer.DefaultBooks
                     .FieldName = Fields(i).Name,
                     .Description = Fields(i).Caption,
                     .Documentation = Fields(i).Caption,
-                    .FieldType = CLS_InternalBook.m_FDString,
+                    .FieldType = Fields(i).FieldType,
                     .Length = Fields(i).Length,
                     .isMandatory = Fields(i).Mandatory,
                     .Letter = String.Empty,

@@ -1,0 +1,21 @@
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
+Imports System.Data.SqlClient
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK
+Imports LORVAVEX.MINETRA.CoreFoundation.Common
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+Imports System.Text
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums
+
+Namespace BusinessLayer
+
+    ''' <summary>
+    ''' Business side of the dividends retention complement: each call is handed on to CLS_Dividendos_DAL.
+    ''' </summary>
+    Public Class CLS_DividendosBAL
+
+        Private dq As New CLS_Dividendos_DAL
+
+    End Class
+
+End Namespace
