@@ -31,6 +31,20 @@ Namespace Business
             Return dq.GetAgrupacionSinClasificar(Origen, TipoComprobante, Transaction)
         End Function
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_AgrupacionesDAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_AgrupacionesDAL.m_BookName, CLS_AgrupacionesDAL.m_BookName, BookTemplateVersion, CLS_AgrupacionesDAL.m_BookName, {
+                ("Nombre", "Nombre", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Descripcion", "Descripcion", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("ParentId", "ParentId", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False),
+                ("PrintFormaName", "PrintFormaName", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Origen", "Origen", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("TipoComprobante", "TipoComprobante", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("IsDefault", "IsDefault", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
     End Class
 
 End Namespace

@@ -15,6 +15,17 @@ Namespace Business
 
         Private dq As New CLS_gRetencionesDAL
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_gRetencionesDAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_gRetencionesDAL.m_BookName, CLS_gRetencionesDAL.m_BookName, BookTemplateVersion, CLS_gRetencionesDAL.m_BookName, {
+                ("IdComprobante", "IdComprobante", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False),
+                ("Clave_Impuesto", "Clave_Impuesto", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("impuesto", "impuesto", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("importe", "importe", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False)})
+        End Function
+
     End Class
 
 End Namespace

@@ -16,6 +16,19 @@ Namespace Business
 
         Private dq As New CLS_gTrasladosDAL
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_gTrasladosDAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_gTrasladosDAL.m_BookName, CLS_gTrasladosDAL.m_BookName, BookTemplateVersion, CLS_gTrasladosDAL.m_BookName, {
+                ("IdComprobante", "IdComprobante", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Clave_Impuesto", "Clave_Impuesto", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("impuesto", "impuesto", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Tipo Factor", "Tipo Factor", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("tasa", "tasa", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("importe", "importe", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
     End Class
 
 End Namespace

@@ -11,6 +11,15 @@ Namespace BusinessLayer
 
         Private dq As New CLS_AddendaTypeDAO
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_AddendaTypeDAO reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_AddendaTypeDAO.BookName, CLS_AddendaTypeDAO.BookName, BookTemplateVersion, CLS_AddendaTypeDAO.BookName, {
+                ("code", "code", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("description", "description", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
     End Class
 
 End Namespace

@@ -16,6 +16,13 @@ Namespace BusinessLayer
 
         Private dq As New CLS_PagosaExtranjeros_DAL
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_PagosaExtranjeros_DAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_PagosaExtranjeros_DAL.BookName, CLS_PagosaExtranjeros_DAL.BookName, BookTemplateVersion, CLS_PagosaExtranjeros_DAL.BookName, Array.Empty(Of (Name As String, Caption As String, FieldType As String, Length As Integer, Mandatory As Boolean))())
+        End Function
+
     End Class
 
 End Namespace

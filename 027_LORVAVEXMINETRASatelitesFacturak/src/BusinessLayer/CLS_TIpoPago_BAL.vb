@@ -14,6 +14,14 @@ Namespace BusinessLayer
 
         Private dq As New CLS_TipoPago_DAL
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_TipoPago_DAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_TipoPago_DAL.BookName, CLS_TipoPago_DAL.BookName, BookTemplateVersion, CLS_TipoPago_DAL.BookName, {
+                ("Tipo_De_Pago", "Tipo_De_Pago", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
     End Class
 
 End Namespace

@@ -28,6 +28,15 @@ Namespace BusinessLayer
             dq.VerifyDefaultCFDTypes()
         End Sub
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_TipoOperacionDAO reads and writes, with a template of its fields.</summary>
+        Public Function GetTipoOperacionBookStructure(Optional ByVal AssemblyName As String = "") As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_TipoOperacionDAO.m_BookNamePrefix, CLS_TipoOperacionDAO.m_BookNamePrefix, BookTemplateVersion, CLS_TipoOperacionDAO.m_BookNamePrefix, {
+                ("Descripcion", "Descripcion", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Tipo_CFD", "Tipo_CFD", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False)})
+        End Function
+
     End Class
 
 End Namespace

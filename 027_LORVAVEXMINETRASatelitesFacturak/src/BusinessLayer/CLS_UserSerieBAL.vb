@@ -17,6 +17,24 @@ Namespace BusinessLayer
             Return dq.GetUserSerie(Filtro)
         End Function
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_UserSerieDAO reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_UserSerieDAO.m_BookNamePrefix, CLS_UserSerieDAO.m_BookNamePrefix, BookTemplateVersion, CLS_UserSerieDAO.m_BookNamePrefix, {
+                ("NOMBRESERIE", "NOMBRESERIE", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("VALUESERIE", "VALUESERIE", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
+    Public Property ConnectionString As String
+        Get
+            Return dq.ConnectionString
+        End Get
+        Set(value As String)
+            dq.ConnectionString = value
+        End Set
+    End Property
+
     End Class
 
 End Namespace

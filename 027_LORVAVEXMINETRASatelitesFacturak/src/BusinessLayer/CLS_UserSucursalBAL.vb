@@ -18,6 +18,24 @@ Namespace BusinessLayer
             Return dq.GetUserSucursal(Filtro)
         End Function
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_UserSucursalDAO reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_UserSucursalDAO.m_BookNamePrefix, CLS_UserSucursalDAO.m_BookNamePrefix, BookTemplateVersion, CLS_UserSucursalDAO.m_BookNamePrefix, {
+                ("AsignadoAUsuario", "AsignadoAUsuario", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Sucursal", "Sucursal", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
+    Public Property ConnectionString As String
+        Get
+            Return dq.ConnectionString
+        End Get
+        Set(value As String)
+            dq.ConnectionString = value
+        End Set
+    End Property
+
     End Class
 
 End Namespace

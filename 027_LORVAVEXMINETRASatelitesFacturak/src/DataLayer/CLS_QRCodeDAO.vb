@@ -14,12 +14,12 @@ Namespace DataLayer
 ''' </summary>
 Partial Public Class CLS_QRCodeDAO
     Inherits CLS_BaseDataObject
-    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-    Private Const NO_COMPROBANTEBOOKID As String = "NO_COMPROBANTEBOOKID"
-    Private Const NO_COMPROBANTEID As String = "NO_COMPROBANTEID"
-    Private Const NO_DIRECTION As String = "NO_DIRECTION"
-    Private Const NO_ID As String = "NO_ID"
-    Private Const NO_QRCODE As String = "NO_QRCODE"
+    ' The book's columns, named as the insert's parameters name their source columns.
+    Private Const NO_COMPROBANTEBOOKID As String = "ComprobanteBookId"
+    Private Const NO_COMPROBANTEID As String = "ComprobanteId"
+    Private Const NO_DIRECTION As String = "Direction"
+    Private Const NO_ID As String = "Id"
+    Private Const NO_QRCODE As String = "QRCode"
 
     ''' <summary>
     ''' Key passed to CLS_MAESTRA to look up the physical table. The table itself is never named in

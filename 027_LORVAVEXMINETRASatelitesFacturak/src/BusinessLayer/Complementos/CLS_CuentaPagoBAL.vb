@@ -16,6 +16,16 @@ Namespace BusinessLayer.Complementos
 
         Private dq As New CLS_CuentaPagoDAL
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_CuentaPagoDAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_CuentaPagoDAL.BookName, CLS_CuentaPagoDAL.BookName, BookTemplateVersion, CLS_CuentaPagoDAL.BookName, {
+                ("CLAVEField", "CLAVEField", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("DESCRIPCIONField", "DESCRIPCIONField", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("CUENTA_CONTABLEField", "CUENTA_CONTABLEField", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
     End Class
 
 End Namespace

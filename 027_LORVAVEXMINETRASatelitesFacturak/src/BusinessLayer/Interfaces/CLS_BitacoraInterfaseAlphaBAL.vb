@@ -15,6 +15,19 @@ Namespace BusinessLayer.Interfaces
 
         Private dq As New CLS_BitacoraInterfaseAlphaDAL
 
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_BitacoraInterfaseAlphaDAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_BitacoraInterfaseAlphaDAL.m_BookName, CLS_BitacoraInterfaseAlphaDAL.m_BookName, BookTemplateVersion, CLS_BitacoraInterfaseAlphaDAL.m_BookName, {
+                ("FechaDeEvento", "FechaDeEvento", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Origen", "Origen", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Evento", "Evento", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Descripcion", "Descripcion", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("UsuarioEvento", "UsuarioEvento", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("Message", "Message", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+        End Function
+
     End Class
 
 End Namespace
