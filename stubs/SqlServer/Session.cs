@@ -108,6 +108,7 @@ CREATE TEMP VIEW sys_objects AS
 CREATE TEMP VIEW sys_tables AS SELECT object_id, name, type FROM sys_objects WHERE type = 'U';
 CREATE TEMP VIEW sys_views AS SELECT object_id, name, type FROM sys_objects WHERE type = 'V';
 CREATE TEMP VIEW sys_procedures AS SELECT object_id, name, type FROM sys_objects WHERE type = 'P';
+CREATE TEMP VIEW sys_indexes AS SELECT m.name AS name, (SELECT o.id FROM sysobjects o WHERE o.name = m.tbl_name) AS object_id FROM main.sqlite_master m WHERE m.type = 'index';
 CREATE TEMP VIEW syscolumns AS
   SELECT m.rowid AS id, p.name AS name, p.cid + 1 AS colid, p.type AS typename,
          CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS length, CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS prec

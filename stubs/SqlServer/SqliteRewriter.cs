@@ -15,7 +15,7 @@ sealed class SqliteRewriter
     static readonly HashSet<string> TableHints = new(StringComparer.OrdinalIgnoreCase)
     { "NOLOCK", "READUNCOMMITTED", "UPDLOCK", "ROWLOCK", "HOLDLOCK", "READPAST", "TABLOCK", "TABLOCKX", "XLOCK", "PAGLOCK", "READCOMMITTED", "SERIALIZABLE", "REPEATABLEREAD", "NOWAIT" };
 
-    static readonly HashSet<string> SysViews = new(StringComparer.OrdinalIgnoreCase) { "objects", "tables", "columns", "procedures", "views" };
+    static readonly HashSet<string> SysViews = new(StringComparer.OrdinalIgnoreCase) { "objects", "tables", "columns", "procedures", "views", "indexes" };
 
     readonly Session _db;
     readonly Func<string, bool> _isTextVariable;

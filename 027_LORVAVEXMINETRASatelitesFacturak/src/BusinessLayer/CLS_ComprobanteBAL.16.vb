@@ -14,6 +14,8 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
 Namespace BusinessLayer
 
     Partial Public Class CLS_ComprobanteBAL
+        ' The texts this piece reads by name, from the assembly's resources.
+        Private Shared ReadOnly Resources As Global.System.Resources.ResourceManager = My.Resources.ResourceManager
 
 #Region "Methods"
 

@@ -35,5 +35,31 @@ Namespace eBook.BusinessLayer.DefaultBooks
         Public Function GetOrCreateDefaultIntegrador() As CLS_IntegradorConfigInfo
             Return DefaultBookStructure.GetOrCreateIntegrador(DefaultIntegradorCode, BookName, "Integrador Proveedores", "Integrador default del sistema para ver Proveedores.")
         End Function
+
+        Public Const SupplierUsersBookName As String = "eSupplierUser"
+
+        Public Property ConnectionString As String
+            Get
+                Return m_DataLayer.ConnectionString
+            End Get
+            Set(value As String)
+                m_DataLayer.ConnectionString = value
+            End Set
+        End Property
+
+        ''' <summary>The suppliers matching every property the filter sets (read outside the caller's transaction).</summary>
+        Public Function FindBy(ByVal Filter As CLS_SupplierInfo, Optional ByVal Transaction As Object = Nothing) As List(Of CLS_SupplierInfo)
+            Return m_DataLayer.Search(Filter)
+        End Function
+
+        ''' <summary>The book of the suppliers' users (eSupplierUser): the contacts' structure under that name.</summary>
+        Public Function GetBookStructureSupplierUsers(ByVal AssemblyName As String) As CLS_BookStructure
+            Dim Users As CLS_BookStructure = New EndUser().GetEndUserBookStructure(AssemblyName)
+            Users.Book.Name = SupplierUsersBookName
+            Users.Book.HeaderTableName = SupplierUsersBookName
+            Users.Book.Description = "Usuarios de los proveedores"
+            Users.Template.Description = SupplierUsersBookName
+            Return Users
+        End Function
     End Class
 End Namespace

@@ -35,5 +35,43 @@ Namespace eBook.BusinessLayer.DefaultBooks
         Public Function GetOrCreateDefaultIntegrador() As CLS_IntegradorConfigInfo
             Return DefaultBookStructure.GetOrCreateIntegrador(DefaultIntegradorCode, BookName, "Integrador Clientes", "Integrador default del sistema para ver Clientes.")
         End Function
+
+        Public Property ConnectionString As String
+            Get
+                Return m_DataLayer.ConnectionString
+            End Get
+            Set(value As String)
+                m_DataLayer.ConnectionString = value
+            End Set
+        End Property
+
+        ''' <summary>The clients matching every property the filter sets (read outside the caller's transaction).</summary>
+        Public Function FindBy(ByVal Filter As CLS_ClientInfo, Optional ByVal Transaction As Object = Nothing) As List(Of CLS_ClientInfo)
+            Return m_DataLayer.Search(Filter)
+        End Function
+
+        ''' <summary>Updates the client, or stores it when it has no number yet; returns its number.</summary>
+        Public Function Save(ByVal ClientInfo As CLS_ClientInfo) As Integer
+            If ClientInfo.Id > 0 Then
+                m_DataLayer.UpdateRecord(ClientInfo)
+                Return CInt(ClientInfo.Id)
+            End If
+            Return m_DataLayer.InsertRecord(ClientInfo)
+        End Function
+
+        ''' <summary>The help that lists the clients by key and name.</summary>
+        Public Shared Function GetOrCreateHelp() As Integer
+            Return DefaultBookStructure.GetOrCreateHelp(BookName, "Ayuda Clientes", CLS_SupplierInfo.FieldName.Clave, CLS_SupplierInfo.FieldName.RazonSocial)
+        End Function
+
+        ''' <summary>The help that lists the clients by RFC and name.</summary>
+        Public Shared Function GetOrCreateRFCHelp() As Integer
+            Return DefaultBookStructure.GetOrCreateHelp(BookName, "Ayuda RFC Clientes", CLS_SupplierInfo.FieldName.RFC, CLS_SupplierInfo.FieldName.RazonSocial)
+        End Function
+
+        ''' <summary>Gives the clients' book the field of their ledger account (accounts receivable), when it lacks it.</summary>
+        Public Shared Sub cxcCampo_CveCtaContable()
+            DefaultBookStructure.EnsureField(BookName, "CveCtaContable", "Cuenta contable", CLS_InternalBook.m_FDString, 50)
+        End Sub
     End Class
 End Namespace

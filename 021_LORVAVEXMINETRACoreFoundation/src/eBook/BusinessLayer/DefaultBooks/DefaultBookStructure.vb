@@ -80,5 +80,48 @@ Namespace eBook.BusinessLayer.DefaultBooks
             Dim TemplateData As New CLS_Template With {.Description = BookName, .Fields = TemplateFields, .Version = Version}
             Return New CLS_BookStructure(AssemblyName, BookData, Folder, TemplateData)
         End Function
+
+        ''' <summary>
+        ''' The help of that name; while there is none and the book exists, one that lists the book's
+        ''' key and description is created. 0 when the book does not exist.
+        ''' </summary>
+        Public Function GetOrCreateHelp(ByVal BookName As String, ByVal HelpName As String, ByVal KeyField As String, ByVal DescriptionField As String) As Integer
+            Dim Help As New CLS_HELP
+            Dim HelpId As Integer = Help.GetHelpId(HelpName)
+            If HelpId > 0 Then Return HelpId
+            Dim TableName As String = eBOOK.DataLayer.Functions.GetHeaderTableName(BookName)
+            If String.IsNullOrEmpty(TableName) Then Return 0
+            Return Help.Save(New CLS_TabEstInfo With {
+                .Description = HelpName,
+                .TableName = TableName,
+                .Code = String.Format("SELECT [{0}], [{1}] FROM [{2}]", KeyField, DescriptionField, TableName),
+                .Field1 = KeyField, .Header1 = KeyField,
+                .Field2 = DescriptionField, .Header2 = DescriptionField})
+        End Function
+
+        ''' <summary>Gives the help to the header field of that name in the book's template, when both exist.</summary>
+        Public Sub SetFieldHelp(ByVal BookName As String, ByVal FieldName As String, ByVal HelpId As Integer)
+            If HelpId <= 0 Then Return
+            Dim Field As CLS_Template_Fields = HeaderField(BookName, FieldName)
+            If Field Is Nothing Then Return
+            Field.HelpId = HelpId
+            Field.Save()
+        End Sub
+
+        ''' <summary>Adds a header field to the book's template when the template lacks one of that name.</summary>
+        Public Sub EnsureField(ByVal BookName As String, ByVal FieldName As String, ByVal Caption As String, ByVal FieldType As String, ByVal Length As Integer)
+            Dim Book As CLS_BookInfo = New CLS_Book().GetBook(BookName)
+            If Book Is Nothing OrElse HeaderField(BookName, FieldName) IsNot Nothing Then Return
+            Call New CLS_Template_Fields With {.TemplateId = Book.TemplateId, .FieldName = FieldName, .Description = Caption, .Documentation = Caption,
+                                               .FieldType = FieldType, .Length = Length, .Letter = String.Empty, .SectionType = "E"c}.Save()
+        End Sub
+
+        Private Function HeaderField(ByVal BookName As String, ByVal FieldName As String) As CLS_Template_Fields
+            Dim Book As CLS_BookInfo = New CLS_Book().GetBook(BookName)
+            If Book Is Nothing Then Return Nothing
+            Dim Found As CLS_Template_Field_Collection = CLS_Template_Fields.FindBy(New CLS_Template_Fields With {.FieldName = FieldName, .SectionType = "E"c, .TemplateId = Book.TemplateId})
+            If Found Is Nothing OrElse Found.Count = 0 Then Return Nothing
+            Return Found(0)
+        End Function
     End Module
 End Namespace
