@@ -50,5 +50,23 @@ Public Class CLS_ReportQuestionInfo
     Public Property FiltroPadre As String = ""
     Public Property AyudaMultiple As Boolean
 
+
+    ' The field types, comparisons and environment variables of the report questions, under the
+    ' names the satellites give them.
+    Public Const FieldTypeString As String = "CHAR"
+
+    Public NotInheritable Class eFieldType
+        Public Const eString As String = "CHAR"
+        Public Const dtCboPmySql As String = "dtCboPmySql"
+    End Class
+
+    Public NotInheritable Class eCompareType
+        Public Const eEqual As String = "="
+    End Class
+
+    Public Enum eEnvironmentVar
+        None
+        User
+    End Enum
 End Class
 End Namespace

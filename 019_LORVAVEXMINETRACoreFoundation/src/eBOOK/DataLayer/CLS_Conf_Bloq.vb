@@ -9,6 +9,12 @@ Namespace eBOOK.DataLayer
     Public Class CLS_Conf_Bloq
         Public Const TableName As String = "CONF_BLOQ"
 
+
+        ' The catalogue column of a book's name, and the names of the monthly invoicing books
+        ' (kind, year and month).
+        Public Const BookName_FieldName As String = "Name"
+        Public Const BookName_Facturacion As String = "{0}_{1}_{2}"
+        Public Const BookName_Regular As String = "Facturacion"
         Public Property ConnectionString As String = PROCNASA.GLOBAL.CONFIG?.SystemConnectionString
 
         Public Sub New()

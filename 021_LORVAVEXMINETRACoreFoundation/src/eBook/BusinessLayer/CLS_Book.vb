@@ -473,5 +473,14 @@ Namespace eBook.BusinessLayer
             Return DalBook.GetNumDocFromFilter(BookId, FilterString)
         End Function
 
+
+        ' Book and field names the satellites read from here: the default products' book, the query
+        ' its help starts with (the book's number completes the table name T_<number>), the invoices'
+        ' books and the field of a document's PDF.
+        Public Const DefaultProductsName As String = DefaultBooks.CLS_ProductBAL.BookName
+        Public Const DefaultProductTemplateCode As String = "SELECT Clave AS Code, Descripcion AS Name FROM T_"
+        Public Const Facturas_ As String = "Facturas_"
+        Public Const Comprobantes__ As String = "Comprobantes__"
+        Public Const PDFFile As String = "PDFFile"
     End Class
 End Namespace

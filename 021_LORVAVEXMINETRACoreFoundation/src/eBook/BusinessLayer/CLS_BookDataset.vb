@@ -25,7 +25,7 @@ Namespace eBook.BusinessLayer
         Private ReadOnly BookId As Integer
 
         Public Sub New(ByVal BookName As String)
-            Me.New(BookName, Nothing, Nothing, Nothing)
+            Me.New(BookName, CStr(Nothing), Nothing, Nothing)
         End Sub
 
         Public Sub New(ByVal BookName As String, ByVal Filter As String)
@@ -169,6 +169,49 @@ Namespace eBook.BusinessLayer
         End Function
 
         ''' <summary>Runs the statement in the caller's transaction when there is one.</summary>
+
+        ' The kinds of books and procedures the satellites open datasets of, and the columns and
+        ' original field types those datasets name.
+        Public Const NOMINA_BOOK_LABEL As String = "Nomina"
+
+        Public Enum eBookTypes
+            Regular
+            Nomina
+        End Enum
+
+        Public Enum ProcedureName
+            procGetBooksGuardata
+        End Enum
+
+        Public NotInheritable Class Fields
+            Public Const idGuardata As String = "idGuardata"
+        End Class
+
+        Public NotInheritable Class OriginalTypes
+            Public Const AlphaNumericKey As String = "AlphaNumericKey"
+            Public Const ImportQueryWizard As String = "ImportQueryWizard"
+            Public Const InsertQueryWizard As String = "InsertQueryWizard"
+            Public Const Jack As String = "Jack"
+            Public Const Provider As String = "Provider"
+            Public Const ProvidersProducts As String = "ProvidersProducts"
+            Public Const QRCode As String = "QRCode"
+            Public Const account As String = "account"
+            Public Const complement As String = "complement"
+            Public Const product As String = "product"
+            Public Const report As String = "report"
+            Public Const subset As String = "subset"
+        End Class
+
+        ''' <summary>The documents of a book of that kind (all kinds are read alike).</summary>
+        Public Sub New(ByVal BookName As String, ByVal BookType As eBookTypes, ByVal Transaction As CLS_SqlCommandWithTransaction, ByVal ConnectionString As String)
+            Me.New(BookName, CStr(Nothing), Transaction, ConnectionString)
+        End Sub
+
+        ''' <summary>The rows the stored procedure returns, as the header table (Executor names the way procedures are run: EXEC).</summary>
+        Public Sub New(ByVal Executor As String, ByVal Procedure As ProcedureName)
+            ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+            HeaderTable = Query(String.Format("EXEC [{0}]", Procedure.ToString()))
+        End Sub
         Private Function Run(ByVal Sql As String, ByVal ParamArray Values As Object()) As Object
             If Transact Is Nothing Then Return Common.DataLayer.ModDataHelper.GetValue(ConnectionString, Sql, Values)
             Using Command As New SqlCommand(Sql, Transact.Connection, Transact.Transaction)

@@ -636,6 +636,24 @@ Namespace eBook.BusinessLayer
 
 #End Region
 
+
+        ''' <summary>The header section of a template, as the satellites name it.</summary>
+        Public NotInheritable Class E_SectionType
+            Public Const Encabezado As Char = "E"c
+        End Class
+
+        ''' <summary>Field types under the names the satellites give them.</summary>
+        Public NotInheritable Class cDatatype
+            Public Const YesNo As String = eBOOK.DataLayer.Functions.Constant_FieldCheck
+        End Class
+
+        ''' <summary>The last column letter given to the template's fields (empty when it has none).</summary>
+        Public Function GetLastLetter(ByVal TemplateId As Integer) As String
+            Dim Fields As CLS_Template_Field_Collection = CLS_Template_Fields.FindBy(New CLS_Template_Fields With {.TemplateId = TemplateId})
+            If Fields Is Nothing Then Return String.Empty
+            Return Fields.Cast(Of CLS_Template_Fields)().Select(Function(f) If(f.Letter, String.Empty)).
+                OrderBy(Function(l) l.Length).ThenBy(Function(l) l, StringComparer.OrdinalIgnoreCase).LastOrDefault()
+        End Function
     End Class
 
 End Namespace

@@ -81,6 +81,11 @@ Namespace eBook.EntityObjects.InternalBooks
             Reporte
         End Enum
 
+
+        ''' <summary>The option types of the menu (rows of EXEC02: 1 is EXE, a program).</summary>
+        Public Enum eOptionType
+            Executable = 1
+        End Enum
 #Region "Campos - Constantes"
 
         ''' <summary>
