@@ -117,21 +117,21 @@ Public Class CLS_CompaniaDAO
             With CompaniaInfo
                 ' Field names must match the column names read in GetCompaniaInfo exactly,
                 ' spelling included, or saved values will not read back.
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredCode", .Rfc, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredName", .RazonSocial, DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredCode", .Rfc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredName", .RazonSocial, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
 
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressStreet", .DomicilioFical.Calle, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoExterior", .DomicilioFical.noExterior, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoInterior", .DomicilioFical.noInterior, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNeighborood", .DomicilioFical.Colonia, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressLocation", .DomicilioFical.Localidad, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddresscounty", .DomicilioFical.Municipio, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressRegion", .DomicilioFical.Estado, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressCountry", .DomicilioFical.Pais, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressZipCode", .DomicilioFical.CodigoPostal, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressReference", .DomicilioFical.Referencia, DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressStreet", .DomicilioFical.Calle, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoExterior", .DomicilioFical.noExterior, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoInterior", .DomicilioFical.noInterior, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNeighborood", .DomicilioFical.Colonia, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressLocation", .DomicilioFical.Localidad, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddresscounty", .DomicilioFical.Municipio, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressRegion", .DomicilioFical.Estado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressCountry", .DomicilioFical.Pais, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressZipCode", .DomicilioFical.CodigoPostal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressReference", .DomicilioFical.Referencia, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
 
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("telephone", .Telefono, DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("telephone", .Telefono, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
             End With
 
             Dim NewDocumentNumber As Integer = 0
@@ -152,21 +152,21 @@ Public Class CLS_CompaniaDAO
             With CompaniaInfo
                 ' Same field list as Insert. Keep both in step with the read mapping when adding
                 ' or renaming a column.
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredCode", .Rfc, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredName", .RazonSocial, DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredCode", .Rfc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("registeredName", .RazonSocial, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
 
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressStreet", .DomicilioFical.Calle, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoExterior", .DomicilioFical.noExterior, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoInterior", .DomicilioFical.noInterior, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNeighborood", .DomicilioFical.Colonia, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressLocation", .DomicilioFical.Localidad, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddresscounty", .DomicilioFical.Municipio, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressRegion", .DomicilioFical.Estado, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressCountry", .DomicilioFical.Pais, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressZipCode", .DomicilioFical.CodigoPostal, DataLayer.ModEnums.FieldType.Normal))
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressReference", .DomicilioFical.Referencia, DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressStreet", .DomicilioFical.Calle, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoExterior", .DomicilioFical.noExterior, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNoInterior", .DomicilioFical.noInterior, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressNeighborood", .DomicilioFical.Colonia, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressLocation", .DomicilioFical.Localidad, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddresscounty", .DomicilioFical.Municipio, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressRegion", .DomicilioFical.Estado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressCountry", .DomicilioFical.Pais, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressZipCode", .DomicilioFical.CodigoPostal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("partyAddressReference", .DomicilioFical.Referencia, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
 
-                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("telephone", .Telefono, DataLayer.ModEnums.FieldType.Normal))
+                ListFieldValues.Add(New Common.DataLayer.CLS_FieldValues("telephone", .Telefono, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Normal))
             End With
 
             Dim UpdatedDocumentNumber As Integer = 0

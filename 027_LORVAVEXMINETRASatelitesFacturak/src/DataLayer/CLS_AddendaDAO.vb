@@ -210,40 +210,40 @@ Namespace DataLayer
 					' The IIf puts " AND " only in front of the second and later conditions. With
 					' Id and Rfc set, the result is ID_ADDENDA=5 AND CAMPO_RFC='x'.
 					If AddendaInfoAux.Id <> AddendaInfo.Id Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(CoreFoundation.eBOOK.DataLayer.BookDomainsIn.ID_ADDENDA & "={0}", AddendaInfo.Id)
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(Facturak.BookDomainsIn.ID_ADDENDA & "={0}", AddendaInfo.Id)
 
 					If AddendaInfoAux.Rfc <> AddendaInfo.Rfc Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_RFC & "='{0}'", EscapeSqlText(AddendaInfo.Rfc))
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(Facturak.BookDomainsIn.CAMPO_RFC & "='{0}'", EscapeSqlText(AddendaInfo.Rfc))
 
 					If AddendaInfoAux.NombreComercial <> AddendaInfo.NombreComercial Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_LOCALIDAD_NOMBRECOMERCIAL & "='{0}'", EscapeSqlText(AddendaInfo.NombreComercial))
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(Facturak.BookDomainsIn.CAMPO_LOCALIDAD_NOMBRECOMERCIAL & "='{0}'", EscapeSqlText(AddendaInfo.NombreComercial))
 
 					If AddendaInfoAux.TipoComprobante <> AddendaInfo.TipoComprobante Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", CoreFoundation.eBOOK.DataLayer.BookDomainsIn.TIPO_COMPROBANTE_ADDENDA, EscapeSqlText(AddendaInfo.TipoComprobante))
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", Facturak.BookDomainsIn.TIPO_COMPROBANTE_ADDENDA, EscapeSqlText(AddendaInfo.TipoComprobante))
 
 					If AddendaInfoAux.AddendaXmlFile <> AddendaInfo.AddendaXmlFile Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML & "='{0}'", EscapeSqlText(AddendaInfo.AddendaXmlFile))
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format(Facturak.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML & "='{0}'", EscapeSqlText(AddendaInfo.AddendaXmlFile))
 
 					If AddendaInfoAux.AddendaType <> AddendaInfo.AddendaType Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_ADDENDATIPO, EscapeSqlText(AddendaInfo.AddendaType))
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", Facturak.BookDomainsIn.CAMPO_ADDENDATIPO, EscapeSqlText(AddendaInfo.AddendaType))
 
 					If AddendaInfoAux.AddendaBookId <> AddendaInfo.AddendaBookId Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_ADDENDALIBROID, AddendaInfo.AddendaBookId)
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", Facturak.BookDomainsIn.CAMPO_ADDENDALIBROID, AddendaInfo.AddendaBookId)
 
 					If AddendaInfoAux.AdddendaViewId <> AddendaInfo.AdddendaViewId Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_ADDENDAVISTAID, AddendaInfo.AdddendaViewId)
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", Facturak.BookDomainsIn.CAMPO_ADDENDAVISTAID, AddendaInfo.AdddendaViewId)
 
 					If AddendaInfoAux.AddendaComplemento <> AddendaInfo.AddendaComplemento Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_ADDENDATIPOCOMPLEMENTO, EscapeSqlText(AddendaInfo.AddendaComplemento))
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", Facturak.BookDomainsIn.CAMPO_ADDENDATIPOCOMPLEMENTO, EscapeSqlText(AddendaInfo.AddendaComplemento))
 
 					' The flag is written as 1 or 0 inside quotes, matching how the boolean column
 					' is stored.
 					If AddendaInfoAux.IsAddendaGeneral <> AddendaInfo.IsAddendaGeneral Then _
-						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_ADDENDAGENERAL, If(AddendaInfo.IsAddendaGeneral = True, 1, 0))
+						SQLWhere &= IIf(SQLWhere.Trim = String.Empty, String.Empty, " AND ") & String.Format("{0}='{1}'", Facturak.BookDomainsIn.CAMPO_ADDENDAGENERAL, If(AddendaInfo.IsAddendaGeneral = True, 1, 0))
 
 
 					Dim HeaderTable As String
-					HeaderTable = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(CoreFoundation.eBOOK.DataLayer.BookDomainsIn.FACTURA_ADDENDAS_ENCABEZADO)
+					HeaderTable = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(Facturak.BookDomainsIn.FACTURA_ADDENDAS_ENCABEZADO)
 					Dt_Addendas = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE {1}", HeaderTable, SQLWhere), ConnectionString)
 
 					If Not Dt_Addendas Is Nothing AndAlso Dt_Addendas.Rows.Count > 0 Then
@@ -311,7 +311,7 @@ Namespace DataLayer
 				TableName = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(BookId)
 
 				If Not String.IsNullOrEmpty(TableName) Then
-					CommandText = String.Format("SELECT max(" & CoreFoundation.eBOOK.DataLayer.BookDomainsIn.ID_DOCUMENTO & ") FROM {0} WHERE {1}=0", TableName, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.LIBRO_ID)
+					CommandText = String.Format("SELECT max(" & Facturak.BookDomainsIn.ID_DOCUMENTO & ") FROM {0} WHERE {1}=0", TableName, Facturak.BookDomainsIn.LIBRO_ID)
 				Else
 					' A book with no header table stops here, before any query is built.
 					Throw New Exception($"No fué posible establecer el nombre de la tabla por el Libro {BookId}")
@@ -321,9 +321,9 @@ Namespace DataLayer
 				' nonzero result adds the book id to the filter. Zero makes the lookup use the
 				' document id alone.
 				If CBool(SqlHelper.ExecuteScalar(CommandText, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)) Then
-					CommandText = String.Format("SELECT " & CoreFoundation.eBOOK.DataLayer.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2} AND {3}={4}", TableName, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.DOCUMENTO_ID, OperationId, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.LIBRO_ID, OperationBookId)
+					CommandText = String.Format("SELECT " & Facturak.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2} AND {3}={4}", TableName, Facturak.BookDomainsIn.DOCUMENTO_ID, OperationId, Facturak.BookDomainsIn.LIBRO_ID, OperationBookId)
 				Else
-					CommandText = String.Format("SELECT " & CoreFoundation.eBOOK.DataLayer.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2}", TableName, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.DOCUMENTO_ID, OperationId)
+					CommandText = String.Format("SELECT " & Facturak.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2}", TableName, Facturak.BookDomainsIn.DOCUMENTO_ID, OperationId)
 				End If
 				' Returns the first column of the first row, converted to Integer.
 				Return SqlHelper.ExecuteScalar(CommandText.ToString, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
@@ -352,16 +352,16 @@ Namespace DataLayer
 					Dim AQuery As New Text.StringBuilder
 					' All statements are sent as one batch on one connection, so they run in the
 					' order they were appended.
-					AQuery.AppendLine(String.Format("Select max(" & CoreFoundation.eBOOK.DataLayer.BookDomainsIn.ID_DOCUMENTO & ") from {0} where {1}=0;", TableName, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.LIBRO_ID))
+					AQuery.AppendLine(String.Format("Select max(" & Facturak.BookDomainsIn.ID_DOCUMENTO & ") from {0} where {1}=0;", TableName, Facturak.BookDomainsIn.LIBRO_ID))
 					' The view is dropped before it is created so that a second call does not fail
 					' because the view already exists.
 					AQuery.AppendLine("DROP VIEW IF EXISTS EPF_ADDENDAS;")
-					AQuery.AppendLine(String.Format("CREATE VIEW EPF_ADDENDAS AS SELECT " & CoreFoundation.eBOOK.DataLayer.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2} AND {3}={4};", TableName, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.DOCUMENTO_ID, OperationId, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.LIBRO_ID, OperationBookId))
+					AQuery.AppendLine(String.Format("CREATE VIEW EPF_ADDENDAS AS SELECT " & Facturak.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2} AND {3}={4};", TableName, Facturak.BookDomainsIn.DOCUMENTO_ID, OperationId, Facturak.BookDomainsIn.LIBRO_ID, OperationBookId))
 					AQuery.AppendLine("SELECT * FROM EPF_ADDENDAS;")
 					' Dropping the view again right after reading it keeps it from outliving this
 					' call.
 					AQuery.AppendLine("DROP VIEW IF EXISTS EPF_ADDENDAS;")
-					AQuery.AppendLine(String.Format("Create View " & BookName & " as SELECT " & CoreFoundation.eBOOK.DataLayer.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2};", TableName, CoreFoundation.eBOOK.DataLayer.BookDomainsIn.DOCUMENTO_ID, OperationId))
+					AQuery.AppendLine(String.Format("Create View " & BookName & " as SELECT " & Facturak.BookDomainsIn.ADDENDA_ID & " FROM {0} WHERE {1}={2};", TableName, Facturak.BookDomainsIn.DOCUMENTO_ID, OperationId))
 
 					QueryTable = SqlHelper.ExecuteDatatable(AQuery.ToString, ConnectionString)
 				Else
@@ -386,12 +386,12 @@ Namespace DataLayer
 			Dim HeaderTable As String
 
 			Try
-				HeaderTable = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(CoreFoundation.eBOOK.DataLayer.BookDomainsIn.FACTURA_ADDENDAS_ENCABEZADO)
+				HeaderTable = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(Facturak.BookDomainsIn.FACTURA_ADDENDAS_ENCABEZADO)
 
 				' Only the XML file column of the header table is changed. The statement acts on
 				' every template row at once and is not part of any transaction with the other
 				' methods.
-				sqlCommand = $"ALTER TABLE {HeaderTable} CHANGE {CoreFoundation.eBOOK.DataLayer.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML} TEXT NULLABLE"
+				sqlCommand = $"ALTER TABLE {HeaderTable} CHANGE {Facturak.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML} TEXT NULLABLE"
 				SqlHelper.ExecuteNonQuery(sqlCommand, ConnectionString)
 
 			Catch ex As Exception

@@ -879,7 +879,7 @@ Namespace DataLayer
             Dim eBookDAO As New eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = Me.ConnectionString}
             Dim structureHeader_BookName As String = eBookDAO.GetHeaderTableName(BookName)
             Dim structureDetails_BookName As String = eBookDAO.GetHeaderTableName("__STRUCTURE_EMISOR_FACTURAK3.3_SERIES_PAG_TO_COMPLETE__")
-            Return SqlHelper.ExecuteDatatable(String.Format(eBOOK.DataLayer.Queries.GetSeriesPAG, structureHeader_BookName, structureDetails_BookName), ConnectionString)
+            Return SqlHelper.ExecuteDatatable(String.Format(DataLayer.Queries.GetSeriesPAG, structureHeader_BookName, structureDetails_BookName), ConnectionString)
         End Function
 
 

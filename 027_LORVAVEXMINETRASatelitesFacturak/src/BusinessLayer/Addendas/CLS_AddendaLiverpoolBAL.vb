@@ -71,7 +71,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Número Pedido Liverpool"
                 Template.Documentation = "Número Pedido Liverpool"
                 Template.FieldName = "Consecutivo"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = False
                 ' Hidden and given TabIndex 0, like the block after it. This keeps both apart from
                 ' the visible fields, whose tab order starts at 10.
@@ -93,7 +93,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Cantidad"
                 Template.Documentation = "Cantidad"
                 Template.FieldName = "FOLIO_PEDIDO"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = False
                 Template.Hide = True
                 Template.Length = 50
@@ -116,7 +116,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Folio del pedido."
                 Template.Documentation = String.Empty
                 Template.FieldName = "Folio_Pedido"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' This block sets Hide explicitly. The visible fields after it leave Hide unset,
                 ' so they take the value a new CLS_Template_Fields starts with.
@@ -138,7 +138,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Nombre del Cliente que compra"
                 Template.Documentation = String.Empty
                 Template.FieldName = "Nombre_Cliente"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50%
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -155,7 +155,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Tipo de Compras a realizar."
                 Template.Documentation = String.Empty
                 Template.FieldName = "Tipo_Compra"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 20
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -172,7 +172,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Modo en que se Enviaran los Paquetes."
                 Template.Documentation = "ENVIADOS EN EMPAQUES, PAQUETES O EN PALETAS DE CARGO"
                 Template.FieldName = "Modo_Embarque"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 20
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -191,7 +191,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "CodigoPaquetes a Utilizar"
                 Template.Documentation = "Tipo de Empaquetado que se Utilizara."
                 Template.FieldName = "Codigo_Empaque"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 30
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -208,7 +208,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "La regulación fiscal de este registro"
                 Template.Documentation = "CODIGO CAMPO FIJO QUE DEBE SER DE TRES CHARS"
                 Template.FieldName = "Codigo_Regulacion_Fiscal"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' Length 3 matches the documentation text above, which requires a fixed
                 ' three-character code.
@@ -227,7 +227,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Notas de pie de página"
                 Template.Documentation = "NOTAS DEL LIBRO"
                 Template.FieldName = "Notas_Pie_Pagina"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' Length 500 pairs with Width 500, the widest header field.
                 Template.Length = 500
@@ -246,7 +246,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Campo unívoco para identificar ciertos datos en el proveedor"
                 Template.Documentation = "Valor alfanumérico proporcionado por Liverpool para identificar al proveedor"
                 Template.FieldName = "Identificador_Campos"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 20
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -263,7 +263,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "CLAVE UNIVOCA PARA IDENTIFICAR CIERTO DATOS"
                 Template.Documentation = String.Empty
                 Template.FieldName = "Valor_Campo1"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' The default "OC" has 2 characters and fits exactly in Length 2. Any new default
                 ' must not be longer than this.
@@ -285,7 +285,7 @@ Namespace BusinessLayer.Addendas
                 Template.FieldName = "No_Orden_Compra"
                 ' N_Alfa_Numerico rather than N_Cadena is used here, as in Nombre_Sucursal. Per
                 ' the documentation text, the value may be a control number or a barcode.
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Alfa_Numerico
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Alfa_Numerico
                 Template.isMandatory = True
                 Template.Length = 20
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -302,7 +302,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Clave para Identificar OTRO Numero de Orden"
                 Template.Documentation = ""
                 Template.FieldName = "Valor_Campo2"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' The default "OA1" has 3 characters and fills Length 3.
                 Template.Length = 3
@@ -320,7 +320,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Numero Otro de Orden"
                 Template.Documentation = "Numero de Control, de Reporte o codigo de Barras a Utilizar"
                 Template.FieldName = "Numero_Orden_Cliente"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' Length 5 caps this order number at 5 characters.
                 Template.Length = 5
@@ -339,7 +339,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Numero de Remision del Albaran"
                 Template.Documentation = "Numero de Control para que Liverpool lo Identifique"
                 Template.FieldName = "Numero_Remision"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 20
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -356,7 +356,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "NOMBRE SUCURSAL LIVERPOOL"
                 Template.Documentation = "Nombre de la Sucursal de Liverpool"
                 Template.FieldName = "Nombre_Sucursal"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Alfa_Numerico
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Alfa_Numerico
                 Template.isMandatory = True
                 Template.Length = 100
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -373,7 +373,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "TEXTO A IMPRIMIR EN ADDENDA"
                 Template.Documentation = ""
                 Template.FieldName = "Texto_Addenda"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -390,7 +390,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "IDENTIFICADOR NUMERICO DEL ESTABLECIMIENTO"
                 Template.Documentation = "IDENTIFICADOR NUMERICO LIVERPOOL NO TOCAR"
                 Template.FieldName = "Codigo_Establecimiento"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' Length 10 caps the establishment code at 10 characters.
                 Template.Length = 10
@@ -408,7 +408,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Nombre Proveedor"
                 Template.Documentation = "Nombre del Proveedor"
                 Template.FieldName = "Nombre_Proveedor"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -425,7 +425,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Segundo Nombre del Proveedor"
                 Template.Documentation = "Segundo Nombre del Proveedor"
                 Template.FieldName = "Segundo_Nombre_Proveedor"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -442,7 +442,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Nombre Entidad a la Cual Pertenece"
                 Template.Documentation = "Nombre de Entidad del Proveedor"
                 Template.FieldName = "Nombre_Entidad_Proveedor"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -459,7 +459,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Tipo de Operacion del Proveedor"
                 Template.Documentation = "Tipo de Operacion del Provveedor"
                 Template.FieldName = "Tipo_Operacion_Proveedor"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -476,7 +476,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Numero de Proveedor Bogus"
                 Template.Documentation = "Numero de Proveedor interno de Liverpool"
                 Template.FieldName = "Numero_Proveedor"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 ' Letter holds two comma-separated names here, while the other fields leave it
@@ -495,7 +495,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "TIPO DE CLAVE INVARIABLE"
                 Template.Documentation = ""
                 Template.FieldName = "Valor_Campo3"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' The default "ME" has 2 characters and fits within Length 3.
                 Template.Length = 3
@@ -513,7 +513,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "NOMBRE UNIDAD DE MEDIDA"
                 Template.Documentation = "TEXTO FIJO QUE DEBE SER DE LA MISMA DE XML"
                 Template.FieldName = "Valor_Campo4"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 20
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -530,7 +530,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Codigo de Comprador Liverpool"
                 Template.Documentation = "Codigo que le asigna Liverpool al Proveedor"
                 Template.FieldName = "Codigo_Comprador_Liverpool"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -551,7 +551,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "CODIGO PRECIO DE LIVERPOOL"
                 Template.Documentation = "Codigo del precio que le corresponde al Producto"
                 Template.FieldName = "Codigo_Precio"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -573,7 +573,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Codigo GTP del Producto en Liverpool"
                 Template.Documentation = "Identificador Unico Liverpool para cada Producto. (Codigo)"
                 Template.FieldName = "Clave_GTIN"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -590,7 +590,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Nombre Producto Liverpool"
                 Template.Documentation = "Nombre con el cual lo identifica Liverpool"
                 Template.FieldName = "Nombre_Producto"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -607,7 +607,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "ID DEL ARTICULO O PRODUCTO"
                 Template.Documentation = ""
                 Template.FieldName = "Valor_Campo5"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -624,7 +624,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "CODIGO DE GTIN VARIABLE"
                 Template.Documentation = "Codigo de la Fecha Variable"
                 Template.FieldName = "Valor_Campo6"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' The default "VN" has 2 characters and fills Length 2.
                 Template.Length = 2
@@ -643,7 +643,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "DESCRIPCION PRODUCTO"
                 Template.Documentation = "Nombre del Producto por Alfanumerico"
                 Template.FieldName = "Nombre_Producto_2"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' Length 1000 is the longest field in the template. Width 500 is the widest,
                 ' shared only with Notas_Pie_Pagina.
@@ -664,7 +664,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Cantidad"
                 Template.Documentation = "Cantidad Solicitada por el Cliente"
                 Template.FieldName = "Cantidad"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 100
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -683,7 +683,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "ID MEVIDA FIJO"
                 Template.Documentation = "Código para el ID MEDIDA"
                 Template.FieldName = "Valor_Campo7"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' The default "EA" has 2 characters and fits within Length 3.
                 Template.Length = 3
@@ -702,7 +702,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Numero de Orden Compra"
                 Template.Documentation = "Número de Orden de Compra para Liverpool."
                 Template.FieldName = "No_Orden_Compra_Detalle"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -720,7 +720,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Clave Comprador Liverpool"
                 Template.Documentation = "Clave de Comprador Liverpool."
                 Template.FieldName = "Comprador_Liverpool"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -738,7 +738,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Clave Proveedor Liverpool"
                 Template.Documentation = "Clave de Proveedor Liverpool."
                 Template.FieldName = "Proveedor_Liverpool"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -755,7 +755,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "Clave Cliente Liverpool"
                 Template.Documentation = "Clave de Cliente Liverpool."
                 Template.FieldName = "Cliente_Liverpool"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -772,7 +772,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "NUMERO TIENDA DE LIVERPOOL"
                 Template.Documentation = "Codigo de Barras numerico de la tienda Liverpool"
                 Template.FieldName = "No_Tienda_Liverpool"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -792,7 +792,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "NUMERO DEL ALMACEN"
                 Template.Documentation = "Codigo de barras Numerico del Almacen Liverpool"
                 Template.FieldName = "No_Almacen_Liverpool"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
@@ -809,7 +809,7 @@ Namespace BusinessLayer.Addendas
                 Template.Description = "CLAVE QUE DEBE SER DE TRES POSICIONES"
                 Template.Documentation = ""
                 Template.FieldName = "Valor_Campo8"
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Cadena
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Cadena
                 Template.isMandatory = True
                 ' The default "OAE" has 3 characters and fills Length 3, matching the
                 ' three-position rule in the description.
@@ -835,7 +835,7 @@ Namespace BusinessLayer.Addendas
                 Template.FieldName = "Días_Pago"
                 ' The field is numeric, but DefaultValue is still given as text. Whatever
                 ' interprets the template has to read "0" as a number.
-                Template.FieldType = DataAccessLayer.Engine.eFieldDataType.N_Numero
+                Template.FieldType = CoreFoundation.eBook.eFieldDataType.N_Numero
                 Template.isMandatory = True
                 Template.Length = 50
                 Template.Letter = String.Empty                              'Letra de la Columna. 
