@@ -13,4 +13,8 @@ Public NotInheritable Class BookDomainsIn
     Public Const FACTURA_ADDENDAS_ENCABEZADO As String = "FACTURA_ADDENDAS_ENCABEZADO"
     Public Const ID_ADDENDA As String = "ID_ADDENDA"
     Public Const TIPO_COMPROBANTE_ADDENDA As String = "TIPO_COMPROBANTE_ADDENDA"
+    Public Const ADDENDA_ID As String = "ADDENDA_ID"
+    Public Const DOCUMENTO_ID As String = "DOCUMENTO_ID"
+    Public Const ID_DOCUMENTO As String = "ID_DOCUMENTO"
+    Public Const LIBRO_ID As String = "LIBRO_ID"
 End Class

@@ -4,7 +4,7 @@ Imports System.Text
 Imports LORVAVEX.EVRERA.DataAccess
 
 Namespace Data
-Public Class CLS_gComprobanteDAL
+Partial Public Class CLS_gComprobanteDAL
 
     Public Const m_BookName As String = "gComprobanteENC"
     Public Const m_BookDetailName As String = "gComprobanteDET"
