@@ -534,3 +534,58 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+''' <summary>
+''' The look-ups that hide the code's field names and messages behind a key: the field name it
+''' encodes and the message key are returned as given.
+''' </summary>
+Friend NotInheritable Class MinetraLogic
+    Private Sub New()
+    End Sub
+
+    Friend NotInheritable Class Common
+        Private Sub New()
+        End Sub
+
+        Friend Shared Function CodificaEnigma(ByVal Text As String, ByVal Shift As Integer) As String
+            Return Text
+        End Function
+    End Class
+
+    Friend NotInheritable Class Strings
+        Private Sub New()
+        End Sub
+
+        Friend Shared Function MinetraFormatMessage(ByVal Key As String) As String
+            Return Key
+        End Function
+    End Class
+End Class
+
+''' <summary>The texts the payroll import writes to its files, hidden behind members that take no number: each gives its own name.</summary>
+Friend NotInheritable Class m
+    Private Sub New()
+    End Sub
+
+    Friend Shared Function c() As String
+        Return NameOf(c)
+    End Function
+    Friend Shared Function d() As String
+        Return NameOf(d)
+    End Function
+    Friend Shared Function e() As String
+        Return NameOf(e)
+    End Function
+    Friend Shared Function f() As String
+        Return NameOf(f)
+    End Function
+    Friend Shared Function g() As String
+        Return NameOf(g)
+    End Function
+    Friend Shared Function rr() As String
+        Return NameOf(rr)
+    End Function
+    Friend Shared Function td() As String
+        Return NameOf(td)
+    End Function
+End Class

@@ -885,7 +885,7 @@ Namespace Business
             ' above.
             If SerieInfo.Serie = String.Empty Then
                 Dim TipoOperacionBAL As New CLS_TipoOperacionBAL
-                Dim TipoOperacionInfo As CLS_TipoOperacionInfo = TipoOperacionBAL.GetTipoOperacionByTypeCFD(Operations.TypeCFD.Pago)
+                Dim TipoOperacionInfo As CLS_TipoOperacionInfo = TipoOperacionBAL.GetTipoOperacionByTypeCFD(TypeCFD.Pago)
 
                 Dim TipoComprobanteBAL As New CLS_TipoComprobanteBAL
                 Dim TipoComprobanteInfoFind As New CLS_TipoComprobanteInfo

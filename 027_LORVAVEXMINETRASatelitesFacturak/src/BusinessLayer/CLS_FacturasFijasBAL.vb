@@ -22,7 +22,7 @@ Public Class CLS_FacturasFijasBAL
         For Each serie1 As CLS_SerieInfo In series
             ' Null entries are skipped. The first Ingreso series found wins, so the order of the
             ' list decides which template is copied.
-            If serie1 IsNot Nothing AndAlso New CLS_TipoComprobanteBAL().GetTipoComprobante(serie1.OperationType).TipoCfd = Facturak.BusinessLayer.TypeCFD.Ingreso Then serieInfo = serie1 : Exit For
+            If serie1 IsNot Nothing AndAlso New CLS_TipoComprobanteBAL().GetTipoComprobante(serie1.OperationType).TipoCfd = Facturak.TypeCFD.Ingreso Then serieInfo = serie1 : Exit For
         Next
         ' Without an Ingreso series there is no template to copy, so nothing is created.
         If serieInfo Is Nothing Then Exit Function
