@@ -14,32 +14,6 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces
 Namespace BusinessLayer.Interfase
 Partial Public Class CLS_InterfaseGenericSQLBAL
     Implements IFacturakGenericSQLInterfase
-    ' Fields this class uses whose declarations the first commit lacks (typed as they are created).
-    Private BrararaImportDAO As CLS_InterfaseBrararaDAO
-    Private DBFContpaqAdminPaq As CLS_DBFContpaqAdminPaq
-    Private DalmeLinDelCarmenDAO As CLS_XMLDalmeLinDelCarmenDAO
-    Private DradaLinDAO As CLS_InterfazDradaLinDAO
-    Private FenmerenDAO As CLS_InterfaseFenmerenDAO
-    Private FileAgenciasSelneliaDAO As CLS_FilesAgenciasSelneliaDAO
-    Private FileGenericDAO As CLS_FilesGenericDAO
-    Private GrupoKelQDAO As CLS_GrupoVelberoDAO
-    Private JaltaNorDAO As CLS_JaltaNorDAO
-    Private MelvaTra2012DAO As CLS_MelvaTra2012DAO
-    Private SAPImportDAO As CLS_SAPB1DAO
-    Private SoldeniaInterfaseSalesDAO As CLS_SoldeniaInterfaseSalesDAO
-    Private StoreProcedureDAO As CLS_InterfazStoreProcedureDAO
-    Private TacticaImportDAO As CLS_TacticaDAO
-    Private TordeLixDAO As CLS_TordeLixDAO
-    Private VeldavikDAO As CLS_VeldavikDAO
-    Private VelrazoSapDAO As CLS_VelrazoDAO
-    Private XMLBrisavanMeridaDAO As CLS_XMLBrisavanMeridaDAO
-    Private XMLCfd As CLS_XmlCfdV22
-    Private XMLCfdi As CLS_XmlCfdV32
-    Private XMLOrthopedicsDAO As CLS_XMLOrthopedicsDAO
-    Private XMLPelriViaDAO As CLS_XMLPelriViaDAO
-    Private XMLQRDAO As CLS_XMLQRDAO
-    Private ZalviTorDAO As CLS_ZalviTorDAO
-    Private ZenroZoDAO As CLS_ZenroZoDAO
 
 #Region "METODOS DE ACCESO A LA DAO PARA COMPLEMENTO PAGOS"
     ''' <summary>
