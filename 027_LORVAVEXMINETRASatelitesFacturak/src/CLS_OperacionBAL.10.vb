@@ -14,10 +14,10 @@ Partial Public Class CLS_OperacionBAL
                 Dim _complementoCom = New DataLayer.Complementos.CLS_ComercioExteriorDAO With {.ConnectionString = Me.ConnectionString}
                 ' OperationBookId is passed first and OperationId second, the reverse of this
                 ' method's own parameter order. Keep that order when editing either side.
-                Dim listaComplementoCom As List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo) = _complementoCom.GetComplementoByOperationId(OperationBookId, OperationId)
+                Dim listaComplementoCom As List(Of Entity.CLS_ComercioExteriorInfo) = _complementoCom.GetComplementoByOperationId(OperationBookId, OperationId)
                 If listaComplementoCom IsNot Nothing AndAlso listaComplementoCom.Count > 0 Then
                     Dim complementoCE As New List(Of CFDLib.Entities.ComercioExteriorConstruccion.CLS_ComercioExteriorEntity)
-                    For Each _complemento As EntityObjects.Complementos.CLS_ComercioExteriorInfo In listaComplementoCom
+                    For Each _complemento As Entity.CLS_ComercioExteriorInfo In listaComplementoCom
                         Dim _comercioExterior As New CFDLib.Entities.ComercioExteriorConstruccion.CLS_ComercioExteriorEntity
                         _comercioExterior.Version = _complemento.Version
                         _comercioExterior.MotivoTraslado = _complemento.MotivoTraslado

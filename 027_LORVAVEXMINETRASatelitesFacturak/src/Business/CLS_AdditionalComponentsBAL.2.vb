@@ -44,7 +44,7 @@ Namespace Business
 
                                 ' Builds a client catalog dataset holding a single header row for
                                 ' the new client.
-                                Dim oBookReturn As New CLS_BookDataset(Resources.Library.Books.DF_CatalogClient.GetName, Resources.Library.Books.DF_CatalogClient.GetLibraryName)
+                                Dim oBookReturn As New CLS_BookDataset(CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.Books.DF_CatalogClient.GetName, CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.Books.DF_CatalogClient.GetLibraryName)
                                 oRowToComplete = oBookReturn.HeaderTable.NewRow
 
                                 ' The RFC is stored in the column keyed by the friendly name of
@@ -91,7 +91,7 @@ Namespace Business
                                 ' Only the RFC and name are taken from the 3.3 receptor. The
                                 ' address columns are set to empty strings instead of being left
                                 ' as DBNull.
-                                Dim oBookReturn As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(Resources.Library.Books.DF_CatalogClient.GetName, Resources.Library.Books.DF_CatalogClient.GetLibraryName)
+                                Dim oBookReturn As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.Books.DF_CatalogClient.GetName, CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.Books.DF_CatalogClient.GetLibraryName)
                                 oRowToComplete = oBookReturn.HeaderTable.NewRow
 
                                 oRowToComplete(DefaultBooks.Resources.Client.Rfc_Cliente.GetName) = String.Empty
@@ -227,7 +227,7 @@ Namespace Business
                 Dim oBook = New CoreFoundation.eBook.BusinessLayer.CLS_Book() With {.ConnectionString = ConnectionString}
                 Dim oProductBookInfo As CoreFoundation.eBook.EntityObjects.CLS_BookInfo
 
-                oProductBookInfo = oBook.GetBook(DefaultBooks.Resources.Library.DF_Products.GetName)
+                oProductBookInfo = oBook.GetBook(CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.GetName)
 
                 Dim oTemplate = New CoreFoundation.eBook.BusinessLayer.CLS_Template(oProductBookInfo.TemplateId)
 
@@ -251,13 +251,13 @@ Namespace Business
                 End If
 
                 Dim FielNamesToFilter As String()
-                FielNamesToFilter = {LORVAVEX.MINETRA.Library.DF_Products.ClaveUnidad,
-                                 LORVAVEX.MINETRA.Library.DF_Products.Reteniva86,
-                                 LORVAVEX.MINETRA.Library.DF_Products.Reteisr10,
-                                 LORVAVEX.MINETRA.Library.DF_Products.Reten6,
-                                 LORVAVEX.MINETRA.Library.DF_Products.Iva,
-                                 LORVAVEX.MINETRA.Library.DF_Products.Ieps,
-                                 LORVAVEX.MINETRA.Library.DF_Products.DescGlobal}
+                FielNamesToFilter = {CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.ClaveUnidad,
+                                 CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Reteniva86,
+                                 CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Reteisr10,
+                                 CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Reten6,
+                                 CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Iva,
+                                 CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Ieps,
+                                 CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.DescGlobal}
 
                 ' The seven shown fields are stacked at X=5, with Y = 5 + 20 × (TabIndex − 1). For
                 ' example, Iva has TabIndex 5, which gives Y = 85. Tab order follows the vertical
@@ -269,20 +269,20 @@ Namespace Business
 
                         Select Case oFieldComponent.FieldName
 
-                            Case LORVAVEX.MINETRA.Library.DF_Products.ClaveUnidad
+                            Case CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.ClaveUnidad
 
                                 oFieldComponent.Coord_Y = 5
                                 oFieldComponent.TabIndex = 1
                                 oFieldComponent.Hide = False
 
-                            Case LORVAVEX.MINETRA.Library.DF_Products.Reteniva86
+                            Case CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Reteniva86
 
                                 oFieldComponent.Coord_Y = 25
                                 oFieldComponent.TabIndex = 2
                                 oFieldComponent.Hide = False
 
 
-                            Case LORVAVEX.MINETRA.Library.DF_Products.Reteisr10
+                            Case CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Reteisr10
 
                                 oFieldComponent.Coord_Y = 45
                                 oFieldComponent.TabIndex = 3
@@ -291,25 +291,25 @@ Namespace Business
                                 ' template width.
                                 oFieldComponent.Width = 112
 
-                            Case LORVAVEX.MINETRA.Library.DF_Products.Reten6
+                            Case CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Reten6
 
                                 oFieldComponent.Coord_Y = 65
                                 oFieldComponent.TabIndex = 4
                                 oFieldComponent.Hide = False
 
-                            Case LORVAVEX.MINETRA.Library.DF_Products.Iva
+                            Case CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Iva
 
                                 oFieldComponent.Coord_Y = 85
                                 oFieldComponent.TabIndex = 5
                                 oFieldComponent.Hide = False
 
-                            Case LORVAVEX.MINETRA.Library.DF_Products.Ieps
+                            Case CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Ieps
 
                                 oFieldComponent.Coord_Y = 105
                                 oFieldComponent.TabIndex = 6
                                 oFieldComponent.Hide = False
 
-                            Case LORVAVEX.MINETRA.Library.DF_Products.DescGlobal
+                            Case CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.DescGlobal
 
                                 oFieldComponent.Coord_Y = 125
                                 oFieldComponent.TabIndex = 7
@@ -322,8 +322,8 @@ Namespace Business
                         oFieldComponent.Coord_X = 5
 
                         ' Unit key and ISR retention are shown but cannot be edited in this view.
-                        If oFieldComponent.FieldName = LORVAVEX.MINETRA.Library.DF_Products.ClaveUnidad OrElse
-                        oFieldComponent.FieldName = LORVAVEX.MINETRA.Library.DF_Products.Reteisr10 Then
+                        If oFieldComponent.FieldName = CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.ClaveUnidad OrElse
+                        oFieldComponent.FieldName = CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.Reteisr10 Then
                             oFieldComponent.Read_Only = True
                         End If
 
@@ -360,7 +360,7 @@ Namespace Business
                     Dim oBook As New CoreFoundation.eBook.BusinessLayer.CLS_Book With {.ConnectionString = ConnectionString}
                     ' Without the products book there is nothing to build a view on. Nothing is
                     ' returned and nothing is saved.
-                    Dim oProductBookId = oBook.GetId(Library.DF_Products.GetName)
+                    Dim oProductBookId = oBook.GetId(CoreFoundation.eBook.BusinessLayer.DefaultBooks.Resources.Library.DF_Products.GetName)
 
                     If oProductBookId > 0 Then
                         ' The view has to be saved first, because the subset's SourceId points to

@@ -361,7 +361,7 @@ Namespace Business
                 CertificateBAL.TempPath = TempPath
                 ' The certificate is chosen for the operation's FechaFactura, not for the current
                 ' time, while the CFDI itself is dated at Now by Convert2Comprobante33.
-                Dim CertificadoInfo As Entities.CLS_CertificadoInfo = CertificateBAL.GetCertificadoActivo(OperacionInfo.FechaFactura)
+                Dim CertificadoInfo As Facturak.CLS_CertificadoInfo = CertificateBAL.GetCertificadoActivo(OperacionInfo.FechaFactura)
 
                 If CertificadoInfo Is Nothing Then
                     Throw New Exception("No existe un certificado activo en el catalogo de certificados")

@@ -37,7 +37,7 @@ Namespace Business
                 ' The last argument, false, keeps ShowForm from throwing when a wait form is
                 ' already open. CreateBooks calls ShowForm again while this form is still shown,
                 ' and this argument allows that.
-                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(CoreFoundation.WaitForm1), True, True, False)
+                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(WinForms.WaitForm1), True, True, False)
                 If SplashScreenManager.Default IsNot Nothing Then
                     If Not SplashScreenManager.Default.IsSplashFormVisible Then
                         SplashScreenManager.Default.ShowWaitForm()
@@ -555,7 +555,7 @@ Namespace Business
                 ' Opening again while the caller's wait form is shown does not throw, because the
                 ' last argument is false. The Finally below closes the single
                 ' SplashScreenManager.Default form, which also ends the caller's status display.
-                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(CoreFoundation.WaitForm1), True, True, False)
+                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(WinForms.WaitForm1), True, True, False)
                 If SplashScreenManager.Default IsNot Nothing Then
                     If Not SplashScreenManager.Default.IsSplashFormVisible Then
                         SplashScreenManager.Default.ShowWaitForm()

@@ -812,7 +812,7 @@ Public Class CLS_GalbedexOnQBAL
                 series = New CLS_SerieInfo
                 ' ConnectionString here is the method parameter, which shadows the class property.
                 ' Series, branch and save therefore all use the database chosen for this table.
-                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SerieBAL With {.ConnectionString = ConnectionString}
+                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = ConnectionString}
                 'Modificaciones
                 series = serieb.GetSeriesBySerie(IIf(Not IsDBNull(RenvovikOnQConfig.Serie.ToString), RenvovikOnQConfig.Serie.ToString, serieb.GetSerie(1)))
 
@@ -823,7 +823,7 @@ Public Class CLS_GalbedexOnQBAL
                 sucursal = sucursalbal.GetSucursal(1)
                 prefactura.BookId = series.BookId
                 prefactura.Sucursal = sucursal
-                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL With {.ConnectionString = ConnectionString}
+                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL With {.ConnectionString = ConnectionString}
                 prefacturaBAL.Save(series, prefactura)
                 Return True
             End If
@@ -929,7 +929,7 @@ Public Class CLS_GalbedexOnQBAL
             prefactura.TotalImporte = prefactura.Subtotal + prefactura.ISHImporte + prefactura.TotalIva
             If Not ConfiguracionGalbedexOnQ.FacturaMasDeUnaRazonSocial Then
                 series = New CLS_SerieInfo
-                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SerieBAL
+                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
                 'Modificaciones
 
                 series = serieb.GetSeriesBySerie(IIf(Not IsDBNull(ConfiguracionGalbedexOnQ.Serie.ToString), ConfiguracionGalbedexOnQ.Serie.ToString, serieb.GetSerie(1)))
@@ -942,7 +942,7 @@ Public Class CLS_GalbedexOnQBAL
                 prefactura.BookId = series.BookId
                 prefactura.Sucursal = sucursal
 
-                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL
+                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
                 prefacturaBAL.Save(series, prefactura)
             End If
 
@@ -1440,7 +1440,7 @@ Public Class CLS_GalbedexOnQBAL
         sucursal = sucursalbal.GetSucursal(1)
         prefactura.BookId = series.BookId
         prefactura.Sucursal = sucursal
-        Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL
+        Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
         prefacturaBAL.Save(series, prefactura)
 
 
@@ -1824,7 +1824,7 @@ Public Class CLS_GalbedexOnQBAL
                 prefactura.TotalImporte = prefactura.Subtotal + prefactura.ISHImporte + prefactura.TotalIva
                 Dim series = New CLS_SerieInfo
                 'Modificaciones
-                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SerieBAL With {.ConnectionString = Me.ConnectionString}
+                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = Me.ConnectionString}
 
                 ' A relative path, so File.Exists checks the current working directory, not
                 ' Application.StartupPath as the NASASAHF.exe check does. Without the file only
@@ -1863,7 +1863,7 @@ Public Class CLS_GalbedexOnQBAL
                     End If
                 End If
 
-                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL
+                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
                 prefacturaBAL.ConnectionString = Me.ConnectionString
                 ' Relies on MOD_General.gGeneralConfig being loaded already. AddConceptoAFactura
                 ' loads it only when a catalog match builds a line.

@@ -136,7 +136,7 @@ Namespace DataLayer.Interfaces
                                             ' The complement is built even when IEPS_CUERPO
                                             ' returned no rows. In that case Mercancias is an
                                             ' empty list.
-                                            Dim oComercioExterior As New Facturak.EntityObjects.Complementos.CLS_ComercioExteriorInfo
+                                            Dim oComercioExterior As New Facturak.Entity.CLS_ComercioExteriorInfo
                                             With oComercioExterior
 
                                                 ' Only the first IEPS row for this header is read.
@@ -208,7 +208,7 @@ Namespace DataLayer.Interfaces
 
                                                 .Mercancias = IIf(Not complementoFacturaMercancias Is Nothing, complementoFacturaMercancias, New List(Of CLS_Mercancia))
                                             End With
-                                            Dim lstComercioExterior As New List(Of Facturak.EntityObjects.Complementos.CLS_ComercioExteriorInfo)
+                                            Dim lstComercioExterior As New List(Of Facturak.Entity.CLS_ComercioExteriorInfo)
                                             lstComercioExterior.Add(oComercioExterior)
                                             ' CCE is replaced, not appended to. It always ends up
                                             ' holding a single complement.

@@ -582,8 +582,8 @@ Namespace DataLayer.Interfaces
                                                             If Not parts Is Nothing Then
                                                                 If Values.Trim <> String.Empty AndAlso Values.Substring(0, 1) = "|" Then
                                                                     'AGREGAMOS EL NODO COMERCIO EXTERIOR
-                                                                    Dim ComExt As New List(Of EntityObjects.Complementos.CLS_ComercioExteriorInfo)
-                                                                    Dim ceInfo As New EntityObjects.Complementos.CLS_ComercioExteriorInfo
+                                                                    Dim ComExt As New List(Of Entity.CLS_ComercioExteriorInfo)
+                                                                    Dim ceInfo As New Entity.CLS_ComercioExteriorInfo
                                                                     With ceInfo
                                                                         ' The foreign-trade fields are read by direct index,
                                                                         ' not through GetStringValue. A .com record with

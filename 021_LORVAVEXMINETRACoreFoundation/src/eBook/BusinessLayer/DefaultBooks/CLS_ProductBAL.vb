@@ -7,6 +7,7 @@ Namespace eBook.BusinessLayer.DefaultBooks
         Inherits CLS_BaseDefaultBook
 
         Public Const BookName As String = "eProduct"
+        Public Const HEADER_TABLE_NAME As String = BookName
         Public Const TemplateVersion As String = "4.2.0.2"
 
         Private ReadOnly m_DataLayer As New CLS_ProductDAO

@@ -8,6 +8,11 @@ Namespace eBook.BusinessLayer.DefaultBooks
 
         Public Const BookName As String = "eProductSupplier"
 
+        ''' <summary>The book's name as the views and subsets of the satellites read it.</summary>
+        Public Const Table As String = BookName
+
+        Public ReadOnly Property Fields As New ProductSupplierFields
+
         Private ReadOnly m_DataLayer As New CLS_ProductDAO(BookName)
 
         Public Property ConnectionString As String
