@@ -1,0 +1,17 @@
+Namespace Business
+    ''' <summary>
+    ''' Guardata's book of tipos de comprobante (gTipoComprobante), which Guardata's installer creates. The first
+    ''' commit lacks this class; written from its callers.
+    ''' </summary>
+    Public Class CLS_gTipoComprobante
+        Public Const BookName As String = "gTipoComprobante"
+
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Tipos de comprobante")
+        End Function
+
+        ''' <summary>The default records of the book; none stand in the repository, so there is nothing to add.</summary>
+        Public Sub FillDefaulDataBase()
+        End Sub
+    End Class
+End Namespace
