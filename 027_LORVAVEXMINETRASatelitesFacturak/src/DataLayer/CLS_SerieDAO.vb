@@ -730,7 +730,7 @@ Namespace DataLayer
             Dim sqlSelect As String
             Dim FieldKSAT_FoliosFactura_TableName As String = DataLayer.TableNames.FIELKSAT_FOLIOSFACTURA_TableName
             Try
-                sqlSelect = CONFIG.TableExistsFormat + FieldKSAT_FoliosFactura_TableName + CONFIG.SelectWhereFormat + "RFC_EMISOR = '" + Replace(emisorRFC, "'", "''") + "'"
+                sqlSelect = DataLayer.Queries.TableExistsFormat + FieldKSAT_FoliosFactura_TableName + DataLayer.Queries.SelectWhereFormat + "RFC_EMISOR = '" + Replace(emisorRFC, "'", "''") + "'"
                 Return ExecuteDatatable(sqlSelect, Nothing, Nothing)
             Catch ex As Exception
                 Throw New Exception(String.Format("Error al obtener los folios de factura de la tabla temporal, intentando ejecutar el query: {0}", ex.Message))
@@ -776,7 +776,7 @@ Namespace DataLayer
                     structure_table_detail = maestra.GetDetailTableName(serie.BookId).ToString().Trim()
                     sentenceInsertFolio = String.Format(DataLayer.Queries.RestartProject_InsertDataInDetailsFoliosFromHeader, structure_table_header, structure_table_detail)
                     sql = New StringBuilder()
-                    sql.AppendFormat(DataLayer.Queries.DeleteTableFormat, structure_table_header, structure_table_detail, Global.LORVAVEX.EVRERA.DataAccess.CONFIG.AllRecordsFormat)
+                    sql.AppendFormat(DataLayer.Queries.DeleteTableFormat, structure_table_header, structure_table_detail, DataLayer.Queries.AllRecordsFormat)
                     sql.AppendFormat(DataLayer.Queries.AppendSqlFormat, sentenceInsertFolio)
                     rowsAffected = ExecuteNonQuery(sql.ToString(), Nothing, Nothing)
                 Next
@@ -790,7 +790,7 @@ Namespace DataLayer
                     structure_table_detail = dr(comprobantebal.cdetail).ToString().Trim()
                     sentenceInsertFolio = dr(comprobantebal.cserie).ToString().Trim()
                     sql = New StringBuilder()
-                    sql.AppendFormat(DataLayer.Queries.DeleteTableFormat, structure_table_header, structure_table_detail, Global.LORVAVEX.EVRERA.DataAccess.CONFIG.AllRecordsFormat)
+                    sql.AppendFormat(DataLayer.Queries.DeleteTableFormat, structure_table_header, structure_table_detail, DataLayer.Queries.AllRecordsFormat)
                     sql.AppendFormat(DataLayer.Queries.InsertFoliosFastFormat, sentenceInsertFolio)
                     rowsAffected = ExecuteNonQuery(sql.ToString(), Nothing, Nothing)
                 Next
@@ -800,14 +800,14 @@ Namespace DataLayer
                 dt = comprobantebal.GetComprobantesTables()
                 'Eliminamos los campos de folios timbrados con problemas
                 sql = New StringBuilder()
-                sql.AppendFormat(DataLayer.Queries.DeleteTableFormat, comprobantes_table_header, Global.LORVAVEX.EVRERA.DataAccess.CONFIG.AllRecordsFormat)
+                sql.AppendFormat(DataLayer.Queries.DeleteTableFormat, comprobantes_table_header, DataLayer.Queries.AllRecordsFormat)
                 sql.AppendFormat(DataLayer.Queries.AppendSqlFormat, CLS_ComprobanteInfo.BookName.ToString())
                 rowsAffected = ExecuteNonQuery(sql.ToString(), Nothing, Nothing)
 
                 'Eliminamos la tabla de equivalencias, en caso de que exista
                 Dim sql_deleteEquivalencias As New StringBuilder()
                 If Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.TableExists(DataLayer.TableNames.FIELKSAT_EQUIVPRODSERVCFD_TableName, Global.LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString) Then
-                    sql_deleteEquivalencias.AppendFormat(DataLayer.Queries.DeleteTableFormat, DataLayer.TableNames.FIELKSAT_EQUIVPRODSERVCFD_TableName, Global.LORVAVEX.EVRERA.DataAccess.CONFIG.AllRecordsFormat)
+                    sql_deleteEquivalencias.AppendFormat(DataLayer.Queries.DeleteTableFormat, DataLayer.TableNames.FIELKSAT_EQUIVPRODSERVCFD_TableName, DataLayer.Queries.AllRecordsFormat)
                     rowsAffected = ExecuteNonQuery(sql_deleteEquivalencias.ToString(), Nothing, Nothing)
                 End If
 

@@ -18,6 +18,10 @@ Namespace DataLayer
         Public Const AppendSqlFormat As String = "{0};"
         ''' <summary>{0}: the statement that inserts a series' folios.</summary>
         Public Const InsertFoliosFastFormat As String = "{0};"
+        ''' <summary>The condition that selects every row, and the two halves of a SELECT around a table's name.</summary>
+        Public Const AllRecordsFormat As String = "WHERE 1 = 1"
+        Public Const TableExistsFormat As String = "SELECT * FROM "
+        Public Const SelectWhereFormat As String = " WHERE "
         ''' <summary>The folios of the SAT's list of invoice folios.</summary>
         Public Const GetFoliosListadoSAT As String = "SELECT * FROM [" & TableNames.FIELKSAT_FOLIOSFACTURA_TableName & "]"
         ''' <summary>{0}: the series' table, {1}: the table of payment series to complete; the payment series (operation type 13 and the ones listed).</summary>
