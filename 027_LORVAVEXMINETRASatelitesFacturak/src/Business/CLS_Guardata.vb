@@ -37,7 +37,7 @@ Namespace Business
                 ' The last argument, false, keeps ShowForm from throwing when a wait form is
                 ' already open. CreateBooks calls ShowForm again while this form is still shown,
                 ' and this argument allows that.
-                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(CoreFoundation.WaitForm1), True, True, False)
+                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(WinForms.WaitForm1), True, True, False)
                 If SplashScreenManager.Default IsNot Nothing Then
                     If Not SplashScreenManager.Default.IsSplashFormVisible Then
                         SplashScreenManager.Default.ShowWaitForm()
@@ -139,7 +139,7 @@ Namespace Business
             Dim oBP As New CLS_gOrigen
             BookList.Add(oBP.GetBookStructure(m_AssemblyName))
 
-            Dim GCBAL As New CLS_GeneralConfigBAL
+            Dim GCBAL As New Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL
             BookList.Add(GCBAL.GetBookStructure(m_AssemblyName))
 
             Dim FilesBp As New CLS_FilesAttachedBAL
@@ -492,7 +492,7 @@ Namespace Business
             OrigenBAL.FillDefaulDataBase()
             Dim TipoComprobanteBAL As New CLS_gTipoComprobante
             TipoComprobanteBAL.FillDefaulDataBase()
-            Dim GeneralConfigBAL As New CLS_GeneralConfigBAL
+            Dim GeneralConfigBAL As New Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL
             GeneralConfigBAL.FillDefaulDataBase()
             Dim AgrupacionesBAL As New CLS_AgrupacionesBAL
             AgrupacionesBAL.FillDefaulDataBase()
@@ -555,7 +555,7 @@ Namespace Business
                 ' Opening again while the caller's wait form is shown does not throw, because the
                 ' last argument is false. The Finally below closes the single
                 ' SplashScreenManager.Default form, which also ends the caller's status display.
-                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(CoreFoundation.WaitForm1), True, True, False)
+                SplashScreenManager.ShowForm(New System.Windows.Forms.Form, GetType(WinForms.WaitForm1), True, True, False)
                 If SplashScreenManager.Default IsNot Nothing Then
                     If Not SplashScreenManager.Default.IsSplashFormVisible Then
                         SplashScreenManager.Default.ShowWaitForm()

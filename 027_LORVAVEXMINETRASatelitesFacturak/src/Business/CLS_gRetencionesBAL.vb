@@ -1,0 +1,31 @@
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Data
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
+Imports LORVAVEX.EVRERA
+Imports LORVAVEX.MINETRA
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+Imports LORVAVEX.EVRERA.DataAccess
+
+Namespace Business
+
+    ''' <summary>
+    ''' Business side of the withheld taxes of gMaestra: each call is handed on to CLS_gRetencionesDAL.
+    ''' </summary>
+    Public Class CLS_gRetencionesBAL
+
+        Private dq As New CLS_gRetencionesDAL
+
+        Public Const BookTemplateVersion As String = "1.0.0.0"
+
+        ''' <summary>The book CLS_gRetencionesDAL reads and writes, with a template of its fields.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_gRetencionesDAL.m_BookName, CLS_gRetencionesDAL.m_BookName, BookTemplateVersion, CLS_gRetencionesDAL.m_BookName, {
+                ("IdComprobante", "IdComprobante", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False),
+                ("Clave_Impuesto", "Clave_Impuesto", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("impuesto", "impuesto", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("importe", "importe", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False)})
+        End Function
+
+    End Class
+
+End Namespace
