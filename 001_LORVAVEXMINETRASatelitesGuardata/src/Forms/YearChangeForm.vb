@@ -9,6 +9,11 @@ Public Class YearChangeForm
 
 #End Region
 
+    ''' <summary>The codes the move writes to the log with each record (0, as the other logs' OK).</summary>
+    Public Enum GDCodigosBitacora
+        Actualizado = 0
+    End Enum
+
 
 #Region "Properties"
 
