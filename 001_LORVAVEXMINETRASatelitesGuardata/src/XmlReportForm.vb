@@ -16,14 +16,14 @@ Public Class XmlReportForm
 
 #End Region
 
-    Private maestraInfo As EntityObjects.CLS_gMaestraInfo
-    Public Function GetMaestraInfo() As EntityObjects.CLS_gMaestraInfo
+    Private maestraInfo As Facturak.Entity.CLS_gMaestraInfo
+    Public Function GetMaestraInfo() As Facturak.Entity.CLS_gMaestraInfo
         Return Me.maestraInfo
     End Function
     ''' <summary>
     ''' Must be called before the form loads, because loading reads the stored XML from this value.
     ''' </summary>
-    Public Sub SetMaestraInfo(ByVal value As EntityObjects.CLS_gMaestraInfo)
+    Public Sub SetMaestraInfo(ByVal value As Facturak.Entity.CLS_gMaestraInfo)
         Me.maestraInfo = value
     End Sub
     Private Sub XmlReportForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
