@@ -222,7 +222,7 @@ Partial Friend Module FormLauncher
                     End If
                     ' CFD 4.0 uses its own warning form, and every other version uses the older
                     ' one.
-                    If gGeneralConfig.CFDVersion = eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_3_3_CFDI_PAC_2017 Then
+                    If gGeneralConfig.CFDVersion = eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_4_0_CFDI_PAC_2022 Then
                         Using lFrm As New xFEC260010
                             lFrm.ShowDialog()
                         End Using

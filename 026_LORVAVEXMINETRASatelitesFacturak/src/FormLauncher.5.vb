@@ -621,8 +621,8 @@ Partial Module FormLauncher
 
             Dim _pagos As New CLS_InvoicesPagos()
 
-            Dim _configBAL As CLS_GeneralConfigBAL =
-                New CLS_GeneralConfigBAL()
+            Dim _configBAL As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL =
+                New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL()
 
             _config = _configBAL.LoadGeneralConfiguracion()
 

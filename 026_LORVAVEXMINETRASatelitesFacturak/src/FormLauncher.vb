@@ -407,7 +407,7 @@ Partial Module FormLauncher
     Public Sub OpenCfdInvoiceForm(ByVal f As Form, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs)
         ' The global configuration is reloaded and overwritten on every call, so the version test
         ' below uses the stored value, not a copy from startup.
-        MOD_General.gGeneralConfig = (New CLS_GeneralConfigBAL()).LoadGeneralConfiguracion()
+        MOD_General.gGeneralConfig = (New Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL()).LoadGeneralConfiguracion()
         ' Declared as Object so UrlDocumentation, MdiParent and Show are bound at run time. If the
         ' chosen form lacks one of these members, the call fails at run time rather than at
         ' compile time. There is no Try in this method, so the exception reaches the caller.
@@ -458,7 +458,7 @@ Partial Module FormLauncher
     ''' Invoca la forma de Comprobante Fiscal Digital de acuerdo a la versión configurada.
     ''' </summary>
     Public Sub OpenCfdVersionForm(ByVal f As Form, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs)
-        MOD_General.gGeneralConfig = (New CLS_GeneralConfigBAL()).LoadGeneralConfiguracion()
+        MOD_General.gGeneralConfig = (New Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL()).LoadGeneralConfiguracion()
         Dim frm As Object
         ' This matches OpenCfdInvoiceForm except that CFDI33 opens xFEC260010 here. Any other
         ' version still gets xFEC240011.
