@@ -73,6 +73,23 @@ Namespace eBook.EntityObjects
             Inactive
             ''' <summary>A closed book, as the satellites create theirs: an inactive one.</summary>
             Closed = Inactive
+            ' Members the callers name that this enumeration lacked.
+            ' Other names of an active book.
+            Activo = Active
+            Normal = Active
+            Open = Active
+            Published = Active
+            Producccion = Active
+            vgActive = Active
+            ' Other names of an inactive book.
+            Inactivo = Inactive
+            Disables = Inactive
+            ABIERTO_DIGITALIZACION = 2
+            Desarrollo
+            Draft
+            Hidden
+            Imprimiendo
+            Libro_Registrado
         End Enum
 
         Public Property Id As Integer
