@@ -32,7 +32,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
         ' breaking the grid paint. Examples are a field name the view does not know, whose value's
         ' ToString fails, or a DBNull status in CInt.
         Try
-            If String.IsNullOrWhiteSpace(_gridView.GetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354072793).ToUpper()).ToString()) Then
+            If String.IsNullOrWhiteSpace(gridView.GetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354072793).ToUpper()).ToString()) Then
                 e.Appearance.BackColor = Color.Salmon
                 e.Appearance.BackColor2 = Color.SeaShell
             End If
@@ -40,8 +40,8 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' cancellation time, measured against local Now. For example, a row cancelled at 09:00
             ' turns yellow from 09:00 the next day on. These colors are set after the salmon
             ' check, so an overdue accepted row shows yellow even when it also lacks data.
-            If CInt(_gridView.GetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354075393).ToUpper())) = CInt(eStatus.Aceptado) Then
-                Dim HoraCancelacion As Date = _gridView.GetRowCellValue(e.RowHandle,
+            If CInt(gridView.GetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354075393).ToUpper())) = CInt(eStatus.Aceptado) Then
+                Dim HoraCancelacion As Date = gridView.GetRowCellValue(e.RowHandle,
                     ResourceStrings.GetString(-1354075637).ToUpper())
                 Dim HoraActual = Now
                 Dim tiempocancelado As TimeSpan = HoraActual.Subtract(HoraCancelacion)
@@ -49,11 +49,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 If (tiempocancelado >= Dias24) Then
                     e.Appearance.BackColor = Color.Yellow
                     e.Appearance.BackColor2 = Color.LightYellow
-                    If String.IsNullOrWhiteSpace(_gridView.GetRowCellValue(e.RowHandle,
+                    If String.IsNullOrWhiteSpace(gridView.GetRowCellValue(e.RowHandle,
                             ResourceStrings.GetString(-1354080956)).ToString) Then
                         ' This writes only into a blank message cell, so repainting the row never
                         ' overwrites a message that is already there.
-                        _gridView.SetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354080956), ResourceStrings.GetString(-1354080938))
+                        gridView.SetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354080956), ResourceStrings.GetString(-1354080938))
                     End If
                 End If
 
@@ -63,7 +63,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
     End Sub
 
     Private Sub ToggleFindPanel(sender As Object, e As ItemClickEventArgs)
-        If _gridView.IsFindPanelVisible Then _gridView.HideFindPanel() Else _gridView.ShowFindPanel()
+        If gridView.IsFindPanelVisible Then gridView.HideFindPanel() Else gridView.ShowFindPanel()
     End Sub
 
     Private Sub LimitSelectionToLastRow(sender As Object,
@@ -72,11 +72,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' Only additions are handled. Rows removed by UnselectRow come in as Remove actions
             ' and are not processed again, so one selected row is left.
             If e.Action = CollectionChangeAction.Add Then
-                Dim rows = _gridView.GetSelectedRows
+                Dim rows = gridView.GetSelectedRows
                 For i As Integer = 0 To rows.Length - 1
                     Dim rx = rows(i)
                     If rx <> e.ControllerRow Then
-                        _gridView.UnselectRow(rx)
+                        gridView.UnselectRow(rx)
                     End If
                 Next
             End If
@@ -156,8 +156,8 @@ Partial Public NotInheritable Class CancelacionResponseForm
         bEnableEvents = False
         Me.Cursor = Cursors.WaitCursor
         Try
-            If Me._gridControl IsNot Nothing AndAlso Me._gridControl.DataSource IsNot Nothing Then _
-                CLS_Excel.ExportAndOpenExcelFile(_gridControl)
+            If Me.grdPersonas IsNot Nothing AndAlso Me.grdPersonas.DataSource IsNot Nothing Then _
+                CLS_Excel.ExportAndOpenExcelFile(grdPersonas)
         Catch ex As Exception
             MessageBox.Show(String.Format(ResourceStrings.GetString(-1354083652), ex.Message), ResourceStrings.GetString(-1354089608), MessageBoxButtons.OK,
                 MessageBoxIcon.Exclamation)
@@ -173,7 +173,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Dim dxLayout As New CLS_xtraGridControl
             ' The layout is stored under the form name and ModuleId. Errors are swallowed so that
             ' closing the form is never blocked.
-            dxLayout.SaveDevexpressLayout(Me.Name, CStr(ModuleId), _gridView)
+            dxLayout.SaveDevexpressLayout(Me.Name, CStr(ModuleId), gridView)
         Catch
         End Try
     End Sub
@@ -263,13 +263,13 @@ Partial Public NotInheritable Class CancelacionResponseForm
             For Each DCol As DataColumn In tblDataSet.Tables(ResourceStrings.GetString(-1354083551)).Columns
                 ' Every data column gets a grid column, hidden when new, so that GetRowCellValue
                 ' and the layout can reach fields that are not shown.
-                Dim ClnX As GridColumn = _gridView.Columns.ColumnByFieldName(DCol.ColumnName)
+                Dim ClnX As GridColumn = gridView.Columns.ColumnByFieldName(DCol.ColumnName)
                 If ClnX Is Nothing Then
                     ClnX = New GridColumn
                     ClnX.FieldName = DCol.ColumnName
                     ClnX.Caption = DCol.Caption
                     ClnX.Visible = False
-                    _gridView.Columns.Add(ClnX)
+                    gridView.Columns.Add(ClnX)
                 End If
             Next
             Return tblDataSet.Tables(ResourceStrings.GetString(-1354083551))

@@ -22,8 +22,6 @@ Partial Public NotInheritable Class CancelacionResponseForm
     Private WithEvents _imageCollection As DevExpress.Utils.ImageCollection
     Private WithEvents _layoutControl As DevExpress.XtraLayout.LayoutControl
     Private WithEvents _statusLabel As DevExpress.XtraEditors.LabelControl
-    Private WithEvents _gridControl As DevExpress.XtraGrid.GridControl
-    Private WithEvents _gridView As DevExpress.XtraGrid.Views.Grid.GridView
     Private WithEvents _gridColumnV As DevExpress.XtraGrid.Columns.GridColumn
     Private WithEvents _gridColumnW As DevExpress.XtraGrid.Columns.GridColumn
     Private WithEvents _gridColumnX As DevExpress.XtraGrid.Columns.GridColumn
@@ -77,12 +75,12 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
     Public Sub New()
         ' Must run first, because the grid views and their columns are created here and
-        ' `_gridView` is still Nothing before this call.
+        ' `gridView` is still Nothing before this call.
         Me.InitializeComponent()
 
         ' Only the main view's columns are rewritten. Columns of `_detailGridView` keep the field
         ' names set in the designer.
-        For Each col As DevExpress.XtraGrid.Columns.GridColumn In _gridView.Columns
+        For Each col As DevExpress.XtraGrid.Columns.GridColumn In gridView.Columns
             ' Upper-cases and then trims, so a designer name such as " uuid " becomes "UUID".
             ' Data-source field names must use this upper-case spelling or the column stays empty.
             col.FieldName = col.FieldName.ToUpper.Trim
@@ -93,7 +91,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Next
         Next
         ' The preview field is upper-cased but not trimmed, unlike the column names above.
-        _gridView.PreviewFieldName = _gridView.PreviewFieldName.ToUpper
+        gridView.PreviewFieldName = gridView.PreviewFieldName.ToUpper
     End Sub
 
 End Class

@@ -675,4 +675,57 @@ Partial Class CancellationForm
 
     End Sub
 
+    Friend GridView2 As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend pipipi As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn1 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn8 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn9 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn10 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn11 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridControl1 As DevExpress.XtraGrid.GridControl
+    Friend GridView1 As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend GridColumn2 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn3 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn4 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn5 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn6 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn7 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn12 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn13 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn14 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn15 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn16 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn17 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn18 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn19 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn20 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn21 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn22 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn23 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn24 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn25 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend GridColumn26 As DevExpress.XtraGrid.Columns.GridColumn
+    Friend SelectCheckEdit As DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit
+    Friend GroupCheckEdit As DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit
+    Friend VisibleCheckEdit As DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit
+    Friend RibbonPage1 As DevExpress.XtraBars.Ribbon.RibbonPage
+    Friend RibbonPageGroup2 As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend BarButtonItem12 As DevExpress.XtraBars.BarButtonItem
+    Friend RibbonPageGroup3 As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend BarSubItem1 As DevExpress.XtraBars.BarSubItem
+    Friend BarButtonItem15 As DevExpress.XtraBars.BarButtonItem
+    Friend BarButtonItem6_jdklsjdklsjld As DevExpress.XtraBars.BarButtonItem
+    Friend BarButtonItem11 As DevExpress.XtraBars.BarButtonItem
+    Friend ActionButton As DevExpress.XtraBars.BarButtonItem
+    Friend RibbonPageGroup5 As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend barSubItemFolder As DevExpress.XtraBars.BarButtonItem
+    Friend BarButtonItem1 As DevExpress.XtraBars.BarButtonItem
+    Friend RibbonPageGroup1 As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend BarItem1 As DevExpress.XtraBars.BarButtonItem
+    Friend SmallImageCollection As DevExpress.Utils.ImageCollection
+    Friend LayoutControl1 As DevExpress.XtraLayout.LayoutControl
+    Friend LabelControl3 As DevExpress.XtraEditors.LabelControl
+    Friend LayoutRoot As DevExpress.XtraLayout.LayoutControlGroup
+    Friend CaptionLayoutItem As DevExpress.XtraLayout.LayoutControlItem
+    Friend GridLayoutItem As DevExpress.XtraLayout.LayoutControlItem
 End Class

@@ -1,7 +1,6 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 
 ''' <summary>One change of a received CFD's paid status: the status given and the CFD it was given to.</summary>
 Public Class CLS_HistorialEstatusPagadoInfo
@@ -36,9 +35,9 @@ Public Class CLS_HistorialEstatusPagadoBAL
 
     ''' <summary>Stores the change as a new document of the book; returns its number.</summary>
     Public Function Insert(ByVal Info As CLS_HistorialEstatusPagadoInfo) As Integer
-        Info.Id = InsertinBook(BookName, New List(Of CLS_FieldValues) From {
-            New CLS_FieldValues("Estatus", Info.Estatus), New CLS_FieldValues("ComprobanteBookId", Info.ComprobanteBookId, ModEnums.FieldType.Number),
-            New CLS_FieldValues("ComprobanteId", Info.ComprobanteId, ModEnums.FieldType.Number), New CLS_FieldValues("UUID", Info.UUID)}, Nothing, ConnectionString)
+        Info.Id = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, New List(Of CLS_FieldValues) From {
+            New CLS_FieldValues("Estatus", Info.Estatus), New CLS_FieldValues("ComprobanteBookId", Info.ComprobanteBookId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number),
+            New CLS_FieldValues("ComprobanteId", Info.ComprobanteId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number), New CLS_FieldValues("UUID", Info.UUID)}, Nothing, ConnectionString)
         Return Info.Id
     End Function
 

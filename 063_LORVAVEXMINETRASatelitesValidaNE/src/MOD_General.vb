@@ -70,7 +70,7 @@ Public Module MOD_General
     End Sub
 
     Public Sub PerformMenuGeneralvALIDANETConfigClick(ByVal sender As Object)
-        ShowBook(CLS_GeneralConfigBAL.m_BookName, True)
+        ShowBook(New CLS_GeneralConfigBAL().GetBookStructure(Caption).Book.Name, True)
     End Sub
 
     Public Sub PerformConfigReceivedInvoices(ByVal sender As Object)

@@ -1,7 +1,7 @@
 Namespace My.Resources
 
     ''' <summary>
-    ''' The program's images (blank placeholders) and the script of the SQL function that the
+    ''' The installer's menu and ribbon icons (blank placeholders) and the script of the SQL function that the
     ''' document queries use.
     ''' </summary>
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
@@ -20,69 +20,69 @@ Namespace My.Resources
 
         Friend Property Culture As Global.System.Globalization.CultureInfo
 
-        Friend ReadOnly Property Clientes() As System.Drawing.Bitmap
+        Friend ReadOnly Property Company() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Clientes", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Company", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Comprobantes2() As System.Drawing.Bitmap
+        Friend ReadOnly Property Configuration_Wizard() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Comprobantes2", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Configuration_Wizard", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Consultas() As System.Drawing.Bitmap
+        Friend ReadOnly Property Download_certificates() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Consultas", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Download_certificates", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Consultas_Internas() As System.Drawing.Bitmap
+        Friend ReadOnly Property Print_Formats() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Consultas_Internas", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Print_Formats", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Facturak() As System.Drawing.Bitmap
+        Friend ReadOnly Property Suppliers() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Facturak", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Suppliers", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Facturak_LOGO() As System.Drawing.Bitmap
+        Friend ReadOnly Property Verification() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Facturak_LOGO", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Verification", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property MinetraLogo() As System.Drawing.Bitmap
+        Friend ReadOnly Property Window_Configuration() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("MinetraLogo", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Window_Configuration", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Recepcion() As System.Drawing.Bitmap
+        Friend ReadOnly Property document_import() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Recepcion", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("document_import", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property RecepcionXML() As System.Drawing.Bitmap
+        Friend ReadOnly Property email_templates() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("RecepcionXML", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("email_templates", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property Satelites_UC() As System.Drawing.Bitmap
+        Friend ReadOnly Property folder_documents() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Satelites_UC", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("folder_documents", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 
-        Friend ReadOnly Property ValidaNET() As System.Drawing.Bitmap
+        Friend ReadOnly Property validanet_02() As System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("ValidaNET", Culture), System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("validanet_02", Culture), System.Drawing.Bitmap)
             End Get
         End Property
 

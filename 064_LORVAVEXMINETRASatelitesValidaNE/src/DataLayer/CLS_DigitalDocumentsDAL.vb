@@ -14,7 +14,7 @@ Namespace DataLayer
 ''' from the book name on each call.
 ''' </summary>
 Public Class CLS_DigitalDocumentsDAL
-    Inherits CoreFoundation.CLS_BaseDataObject
+    Inherits Facturak.CLS_BaseDataObject
 
     Public Const BookName As String = "Digital_Documentos"
 
