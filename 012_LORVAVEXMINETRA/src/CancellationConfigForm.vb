@@ -55,7 +55,7 @@ Partial Public NotInheritable Class CancellationConfigForm
     Private _secondaryTabPage As DevExpress.XtraTab.XtraTabPage
     Private _splitContainer As DevExpress.XtraEditors.SplitContainerControl
     Private _detailLayoutControl As DevExpress.XtraLayout.LayoutControl
-    Private ResourceStrings As DevExpress.XtraEditors.SimpleButton
+    Private _unnamedButton As DevExpress.XtraEditors.SimpleButton
     Private _removeButton As DevExpress.XtraEditors.SimpleButton
     Private _ruleGrid As DevExpress.XtraGrid.GridControl
     Private _ruleGridView As DevExpress.XtraGrid.Views.Grid.GridView

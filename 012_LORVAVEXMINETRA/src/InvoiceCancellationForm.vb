@@ -41,7 +41,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     Private _taxColumn As DevExpress.XtraGrid.Columns.GridColumn
     Private _currencyColumn As DevExpress.XtraGrid.Columns.GridColumn
     Private _receiverRfcColumn As DevExpress.XtraGrid.Columns.GridColumn
-    Private ResourceStrings As DevExpress.XtraGrid.Columns.GridColumn
+    Private _unnamedColumn As DevExpress.XtraGrid.Columns.GridColumn
     Private _issuerRfcColumn As DevExpress.XtraGrid.Columns.GridColumn
     Private _detailUuidColumn As DevExpress.XtraGrid.Columns.GridColumn
     Private _paymentMethodColumn As DevExpress.XtraGrid.Columns.GridColumn

@@ -1,5 +1,3 @@
-Imports LORVAVEX.EVRERA
-
 ''' <summary>
 ''' CancelaNet.exe &lt;login&gt; &lt;password&gt; &lt;OPTIONKEY&gt; [parameters], as ValidaNET starts it
 ''' (PCAN): reads Lorvavex.config beside the program, signs the user in and runs the option through
@@ -10,9 +8,9 @@ Friend Module Program
     <STAThread()>
     Sub Main(ByVal args As String())
         Application.EnableVisualStyles()
-        [GLOBAL].SateliteProductName = "CancelaNET"
-        [GLOBAL].CONFIG = New BusinessLayer.CLS_Config99("Lorvavex")
-        With [GLOBAL].CONFIG
+        PROCNASA.[GLOBAL].SateliteProductName = "CancelaNET"
+        PROCNASA.[GLOBAL].CONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Lorvavex")
+        With PROCNASA.[GLOBAL].CONFIG
             .Read()
             .CONN_STRING_SIST = .EstuderConnectionString
             .CONN_STRING_PASS = .PassConnectionString
@@ -20,10 +18,10 @@ Friend Module Program
         End With
         If args.Length < 3 Then
             MessageBox.Show("CancelaNet <usuario> <contraseña> <opción> [parámetros]", "CancelaNET")
-        ElseIf Not Classes.CLS_USUARIO.ExistUsuario_(args(0), args(1)) Then
+        ElseIf Not PROCNASA.Classes.CLS_USUARIO.ExistUsuario_(args(0), args(1)) Then
             MessageBox.Show("No existe el usuario", "CancelaNET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
-            [GLOBAL].gUsuario = Classes.CLS_USUARIO.GetUsuaurioByLogin_(args(0))
+            PROCNASA.[GLOBAL].gUsuario = PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(args(0))
             Dim menuOption As New CancellationMenuOptions With {.OptionKeys = args(2)}
             menuOption.ParameterList.AddRange(args.Skip(3))
             menuOption.PerformOption()
