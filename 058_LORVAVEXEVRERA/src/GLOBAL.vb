@@ -49,18 +49,4 @@ Public Module [GLOBAL]
         Return Key
     End Function
 
-    ''' <summary>
-    ''' Origin files of a satellite's setup links: the PROCNASA library as loaded, the program that
-    ''' defines a link and ValidaNET's program file. The setup links ValidaNET only while the
-    ''' loaded PROCNASA file is not found.
-    ''' </summary>
-    Public Class ORIGEN
-        Public Shared ReadOnly PROCNASA_Load As FileVersionInfo = FileVersionInfo.GetVersionInfo(GetType(ORIGEN).Assembly.Location)
-        ''' <summary>
-        ''' No file names the program that defines a link; it stays empty.
-        ''' </summary>
-        Public Shared RUTADFN As String = String.Empty
-        Public Shared ValidaNET As String = "ValidaNET.exe"
-    End Class
-
 End Module
