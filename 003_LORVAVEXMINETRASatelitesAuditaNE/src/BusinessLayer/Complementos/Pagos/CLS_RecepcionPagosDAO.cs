@@ -52,8 +52,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Complementos.P
         /// <param name="Anio"></param>
         /// <param name="Mes"></param>
         /// <param name="rfcemisor"></param>
+        /// <param name="porfechapago"></param>
+        /// <param name="vercancelados"></param>
         /// <returns></returns>
-        public System.Data.DataTable GetStoredProcedurePagAnt(string Anio, string Mes,string  rfcemisor)
+        public System.Data.DataTable GetStoredProcedurePagAnt(string Anio, string Mes,string  rfcemisor, string porfechapago = null, string vercancelados = null)
         {
             try
             {
