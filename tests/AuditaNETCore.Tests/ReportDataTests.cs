@@ -1,0 +1,136 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using LORVAVEX.EVRERA;
+using LORVAVEX.EVRERA.BusinessLayer;
+using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CatalogosCFDI;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace AuditaNETCore.Tests
+{
+    /// <summary>
+    /// The jobs that run on the library's own scripts and catalogue, against the SQL Server stand-in: the SAT's
+    /// catalogue of CFDI uses, EvveTra's expense report and the monthly reconciliation of metadata and CFDI.
+    /// </summary>
+    public class ReportDataTests : IClassFixture<ReportDataTests.Server>
+    {
+        public sealed class Server : IDisposable
+        {
+            public readonly SqlServerStandIn StandIn = new SqlServerStandIn();
+            public void Dispose() { StandIn.Dispose(); }
+        }
+
+        private readonly string cs;
+
+        public ReportDataTests(Server server)
+        {
+            cs = server.StandIn.ConnectionString("System");
+            GLOBAL.CONFIG = new CLS_Config99("Lorvavex", Path.GetTempPath()) { SystemConnectionString = cs, PassConnectionString = server.StandIn.ConnectionString("Pass") };
+            GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin");
+        }
+
+        /// <summary>The books of one structure, as the installer creates them.</summary>
+        private sealed class Books : CLS_AssemblyStructure
+        {
+            private readonly CLS_BookStructure structure;
+            public Books(CLS_BookStructure structure) { this.structure = structure; }
+            public override string GetAssemblyName() { return "AuditaNET"; }
+            public override List<CLS_BookStructure> GetDefaultBookStruct() { return new List<CLS_BookStructure> { structure }; }
+        }
+
+        /// <summary>AuditaNET's master of the CFDI downloaded from the SAT, with the columns the reports read.</summary>
+        private void MasterTable()
+        {
+            if (SqlHelper.TableExists("gMaestraSAT", cs)) return;
+            SqlHelper.ExecuteNonQuery("CREATE TABLE gMaestraSAT (Num_Doc INT, UUIDSAT NVARCHAR(50), SerieSAT NVARCHAR(20), FolioSAT NVARCHAR(20), "
+                + "RFCEmisorSAT NVARCHAR(13), RazonSocialEmisorSAT NVARCHAR(200), RFCReceptorSAT NVARCHAR(13), FechaFacturacionSAT DATETIME, "
+                + "SubtotalSAT FLOAT, TotalSAT FLOAT, OrigenSAT NVARCHAR(50), CanceladoSAT BIT)", cs);
+        }
+
+        private void Invoice(int id, string uuid, string emisor, string receptor, string fecha, string origen, int cancelado = 0)
+        {
+            SqlHelper.ExecuteNonQuery(string.Format("INSERT INTO gMaestraSAT (Num_Doc, UUIDSAT, RFCEmisorSAT, RazonSocialEmisorSAT, RFCReceptorSAT, FechaFacturacionSAT, SubtotalSAT, TotalSAT, OrigenSAT, CanceladoSAT) "
+                + "VALUES ({0}, '{1}', '{2}', 'Emisor {0}', '{3}', '{4}', 100, 116, '{5}', {6})", id, uuid, emisor, receptor, fecha, origen, cancelado), cs);
+        }
+
+        [Fact]
+        public void UsoCfdiCatalogue_IsImportedFromTheSatsWorkbook()
+        {
+            new Books(new CLS_CFDIUsoCfdiBAL().GetBookStructure("AuditaNET")).ExecuteAssemblyBookStructure();
+
+            new CLS_CFDIUsoCfdiBAL().ImportFromExcel();
+            // imported again, the book holds the catalogue once
+            new CLS_CFDIUsoCfdiBAL().ImportFromExcel();
+
+            DataTable uses = SqlHelper.ExecuteDatatable("SELECT Num_Doc, Clave, Fisica, Moral FROM UsoCFDISAT_ENC ORDER BY Num_Doc", cs);
+            Assert.Equal(24, uses.Rows.Count);
+            DataRow nomina = uses.Select("Clave = 'CN01'").Single();
+            Assert.Equal("No", nomina["Moral"]);
+            DataTable regimes = SqlHelper.ExecuteDatatable("SELECT ClaveRegimenFiscal FROM UsoCFDISAT_DET WHERE Num_Doc = " + nomina["Num_Doc"], cs);
+            Assert.Equal(new[] { "605" }, regimes.Rows.Cast<DataRow>().Select(r => r[0].ToString()));
+            Assert.Equal(11, Convert.ToInt32(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM UsoCFDISAT_DET D INNER JOIN UsoCFDISAT_ENC E ON E.Num_Doc = D.Num_Doc WHERE E.Clave = 'G03'", cs)));
+        }
+
+        [Fact]
+        public void ExpenseReport_JoinsTheTaxesOfAnInvoiceThatCarriesTwo()
+        {
+            MasterTable();
+            Invoice(1, "A-1", "PRO010101AAA", "EMP010101AAA", "2024-03-05", "Proveedores");
+            Invoice(2, "A-2", "PRO010101AAA", "EMP010101AAA", "2024-03-20", "Proveedores");
+            Invoice(3, "A-3", "PRO010101AAA", "EMP010101AAA", "2024-03-21", "Proveedores", 1);
+            Invoice(4, "A-4", "EMP010101AAA", "CLI010101AAA", "2024-03-22", "Clientes");
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ ([Name], [HeaderTableName], [Status]) VALUES ('Aud_ImpuestosTraslados', 'ImpuestosTrasladosSAT', 0)", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE ImpuestosTrasladosSAT (Num_Doc INT, IdComprobante INT, impuesto NVARCHAR(10), tasa FLOAT, importe FLOAT, Base FLOAT)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO ImpuestosTrasladosSAT VALUES (1, 1, '002', 0.16, 8, 50), (2, 1, '002', 0.08, 4, 50), (3, 2, '002', 0.16, 16, 100)", cs);
+
+            var report = new CLS_Reportes_EvveTra_BAL();
+            report.VerifyStoreProcedureEgresos();
+            DataSet result = report.GetReporteEgresos(new DateTime(2024, 3, 1), new DateTime(2024, 3, 31), "EMP010101AAA");
+
+            DataTable invoices = result.Tables["ENC"];
+            Assert.Equal(new[] { "A-1", "A-2" }, invoices.Rows.Cast<DataRow>().Select(r => r["UUID"].ToString()));
+            DataRow joined = invoices.Rows[0];
+            Assert.Equal("VARIOS", joined["Impuesto"]);
+            Assert.Equal(12.0, Convert.ToDouble(joined["ImporteIVA"]));
+            Assert.Equal(100.0, Convert.ToDouble(joined["BaseIva"]));
+            Assert.Equal(2, joined.GetChildRows("Impuestos").Length);
+            Assert.Empty(invoices.Rows[1].GetChildRows("Impuestos"));
+        }
+
+        [Fact]
+        public void MonthlyReconciliation_CountsEachSourceByMonthAndDirection()
+        {
+            MasterTable();
+            Invoice(11, "C-1", "EMP020202BBB", "CLI010101AAA", "2023-02-10", "Clientes");
+            Invoice(12, "C-2", "PRO010101AAA", "EMP020202BBB", "2023-02-11", "Proveedores");
+            Invoice(13, "C-3", "PRO010101AAA", "EMP020202BBB", "2023-02-12", "Proveedores");
+            foreach (string book in new[] { "SAT_CFDI_Diario", "gMetadatosSAT", "gPHPMetadatosSAT" })
+                SqlHelper.ExecuteNonQuery(string.Format("INSERT INTO CONF_BLOQ ([Name], [HeaderTableName], [Status]) VALUES ('{0}', '{0}T', 0)", book), cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SAT_CFDI_DiarioT (Num_Doc INT, Fecha DATETIME, TipoComprobante INT, Cantidad INT)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO SAT_CFDI_DiarioT VALUES (1, '2023-02-10', 1, 1), (2, '2023-02-11', 2, 2), (3, '2023-02-12', 2, 1)", cs);
+            foreach (string table in new[] { "gMetadatosSATT", "gPHPMetadatosSATT" })
+                SqlHelper.ExecuteNonQuery(string.Format("CREATE TABLE {0} (Num_Doc INT, UUID NVARCHAR(50), RFCEmisor NVARCHAR(13), RfcReceptor NVARCHAR(13), FechaEmision DATETIME)", table), cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO gMetadatosSATT VALUES (1, 'C-2', 'PRO010101AAA', 'EMP020202BBB', '2023-02-11'), (2, 'C-3', 'PRO010101AAA', 'EMP020202BBB', '2023-02-12')", cs);
+            var metadata = new CLS_dbMetadatos_DAL();
+            metadata.CreateTable();
+            SqlHelper.ExecuteNonQuery("INSERT INTO dbMetaDatos (UUID, RFCEmisor, RfcReceptor, FechaEmision) VALUES ('C-1', 'EMP020202BBB', 'CLI010101AAA', '2023-02-10')", cs);
+
+            DataTable result = metadata.GetCuadresResult(new DateTime(2023, 1, 1), new DateTime(2023, 12, 31), "EMP020202BBB");
+
+            Assert.Equal(24, result.Rows.Count);
+            DataRow issued = result.Select("Mes = 'Febrero' AND TIPO = 'EMITIDOS'").Single();
+            DataRow received = result.Select("Mes = 'Febrero' AND TIPO = 'RECIBIDOS'").Single();
+            Assert.Equal(new[] { 1, 1, 0, 0, 1 }, new[] { "CANTIDAD_METADATOS", "Cantidad_DetMetadatos", "Cantidad_gMetadatosSAT", "Cantidad_gPHPMetadatosSAT", "CANTIDAD_SAT" }.Select(c => Convert.ToInt32(issued[c])));
+            Assert.Equal(new[] { 3, 0, 2, 0, 2 }, new[] { "CANTIDAD_METADATOS", "Cantidad_DetMetadatos", "Cantidad_gMetadatosSAT", "Cantidad_gPHPMetadatosSAT", "CANTIDAD_SAT" }.Select(c => Convert.ToInt32(received[c])));
+            Assert.Equal(DBNull.Value, result.Select("Mes = 'Marzo' AND TIPO = 'EMITIDOS'").Single()["CANTIDAD_METADATOS"]);
+        }
+    }
+}
