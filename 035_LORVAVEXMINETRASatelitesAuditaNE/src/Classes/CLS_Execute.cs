@@ -14,8 +14,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CAT_SAT;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Operacion;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT;
 
@@ -27,8 +25,6 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CatalogoSAT.Dataset
 using LORVAVEX.MINETRA.WinForms.Common.Classes;
 using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.MINETRA.WinForms.eBOOK;
-using LORVAVEX.MINETRA.Satelites.CORE.WinForms.Forms.Common;
-using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.Common;
 using LORVAVEX.MINETRA.WinForms.eBook.Forms;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.Classes;
