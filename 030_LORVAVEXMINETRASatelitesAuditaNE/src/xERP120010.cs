@@ -6,7 +6,6 @@ using System.Linq;
 using System.Windows.Forms;
 using LORVAVEX.MINETRA.WinForms;
 using System.IO;
-using LORVAVEX.EVRERA.Utils;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.EVRERA.BackgroundTask;
 using DevExpress.XtraGrid.Views.Grid;

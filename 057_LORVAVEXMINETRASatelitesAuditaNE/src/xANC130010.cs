@@ -5,7 +5,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BackgroundTask2;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Process;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Procesos;
+using SATProcessCore.EntityObjects.Procesos;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.Controls;
 
