@@ -57,7 +57,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
                 {
                     Name = BookName,
                     Description = "Configuraciones Pagos ERP",
-                    Status = CLS_BookInfo.eStatus.publicado
+                    Status = CLS_BookInfo.eStatus.Published
                 };
 
                 CLS_Template Template = new CLS_Template()

@@ -19,7 +19,7 @@ using GLOBAL = LORVAVEX.EVRERA.GLOBAL;
 using EMAIL = LORVAVEX.EVRERA.BusinessLayer;
 using Funciones = LORVAVEX.EVRERA.Funciones;
 using System.Diagnostics.Eventing.Reader;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.DefaultBooks;
+using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
@@ -1181,10 +1181,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
         /// previous one at X = 5, and the FieldName values match the columns of the default result
         /// structure.
         /// </summary>
-        public CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection GetFieldCollectionStructure()
+        public CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection GetFieldCollectionStructure()
         {
 
-            CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection items = new CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
+            CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection items = new CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
             CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields item = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields();
 
             #region "Campos de Articulo69B"

@@ -36,7 +36,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
 
         private LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo BookInfo;
         private int IdPagosERP;
-        private LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book BookBAL;
+        private LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book BookBAL;
 
         #endregion
         public CLS_PagosERP_DAL()
@@ -47,7 +47,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 this.MaestraDAL = new CLS_MAESTRA();
                 this.HeaderTableName = MaestraDAL.GetHeaderTableName(BookName);
                 this.Config = new CLS_ConfigERPInfo();
-                this.BookBAL = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book();
+                this.BookBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
                 this.BookInfo = BookBAL.GetBook(BookName);
             }
         }

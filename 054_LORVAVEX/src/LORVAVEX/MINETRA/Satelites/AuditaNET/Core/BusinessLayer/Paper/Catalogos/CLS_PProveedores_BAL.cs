@@ -200,10 +200,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Paper.Catalogo
         /// in the E section. Each Y is 20 plus 20 times the TabIndex, for example TabIndex 12 gives
         /// Y 260. A new field should keep both sequences running.
         /// </summary>
-        public CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection GetFieldCollectionStructure()
+        public CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection GetFieldCollectionStructure()
         {
 
-            CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection FieldCollection = new CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
+            CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection FieldCollection = new CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
             // This first instance is replaced before use. Every field below starts from a fresh
             // object, so adding one to the collection never shares state with another.
             CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields Field = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields();
