@@ -52,7 +52,7 @@ namespace AuditaNETCore.Tests
             if (SqlHelper.TableExists("gMaestraSAT", cs)) return;
             SqlHelper.ExecuteNonQuery("CREATE TABLE gMaestraSAT (Num_Doc INT, UUIDSAT NVARCHAR(50), SerieSAT NVARCHAR(20), FolioSAT NVARCHAR(20), "
                 + "RFCEmisorSAT NVARCHAR(13), RazonSocialEmisorSAT NVARCHAR(200), RFCReceptorSAT NVARCHAR(13), FechaFacturacionSAT DATETIME, "
-                + "SubtotalSAT FLOAT, TotalSAT FLOAT, OrigenSAT NVARCHAR(50), CanceladoSAT BIT)", cs);
+                + "SubtotalSAT FLOAT, TotalSAT FLOAT, OrigenSAT NVARCHAR(50), CanceladoSAT BIT, TipoComprobanteSAT NVARCHAR(5), FHA_ALTA DATETIME)", cs);
         }
 
         private void Invoice(int id, string uuid, string emisor, string receptor, string fecha, string origen, int cancelado = 0)
@@ -103,6 +103,32 @@ namespace AuditaNETCore.Tests
             Assert.Equal(100.0, Convert.ToDouble(joined["BaseIva"]));
             Assert.Equal(2, joined.GetChildRows("Impuestos").Length);
             Assert.Empty(invoices.Rows[1].GetChildRows("Impuestos"));
+        }
+
+        [Fact]
+        public void ProjectStatus_SummarisesTheCompanyAndItsDownloads()
+        {
+            MasterTable();
+            new Books(new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompanyInfoBookStructure("AuditaNET")).ExecuteAssemblyBookStructure();
+            var company = new CLS_BookDataset(LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName);
+            DataRow row = company.HeaderTable.NewRow();
+            row["registeredCode"] = "EMP040404DDD";
+            row["registeredName"] = "Empresa Demo";
+            company.HeaderTable.Rows.Add(row);
+            company.Update();
+            SqlHelper.ExecuteNonQuery("INSERT INTO gMaestraSAT (Num_Doc, UUIDSAT, FechaFacturacionSAT, OrigenSAT, TipoComprobanteSAT, CanceladoSAT, FHA_ALTA) VALUES "
+                + "(31, 'S-1', '2021-07-01', 'Clientes', 'I', 0, '2021-07-02'), (32, 'S-2', '2021-07-05', 'Clientes', 'I', 0, '2021-07-06'), (33, 'S-3', '2021-07-09', 'Clientes', 'I', 1, '2021-07-10')", cs);
+            var status = new CLS_EstatusProyectos_BAL();
+
+            DataRow summary = status.Resumen("System", "Estuder").Rows.Cast<DataRow>().Single();
+            DataTable downloads = status.ResumenAud("System");
+
+            Assert.Equal(new[] { "EMP040404DDD", "Empresa Demo", "SIN CONFIGURAR", "SIN FIEL", "MODULO SIN USO" },
+                new[] { "RFC", "RAZONSOCIAL", "CORREO", "FIELVigencia", "GUARDATA" }.Select(c => summary[c].ToString()));
+            Assert.Equal(new DateTime(2021, 7, 10), Convert.ToDateTime(summary["AUDITANET"]));
+            DataRow july = downloads.Select("ANIO = 2021 AND MES = 7 AND Estatus = 'Vigente'").Single();
+            Assert.Equal(2, Convert.ToInt32(july["CANTIDAD"]));
+            Assert.Equal("Empresa Demo", july["Empresa"]);
         }
 
         [Fact]
