@@ -48,12 +48,15 @@ namespace DevExpress.XtraBars.Ribbon
         public BarItems Items { get { return items; } }
         public RibbonPageCollection Pages { get { return pages; } }
         public RibbonPageCategoryCollection PageCategories { get { return pageCategories; } }
+        public BarManagerCategoryCollection Categories { get; } = new BarManagerCategoryCollection();
         public RibbonQuickAccessToolbar Toolbar { get { return toolbar; } }
         public BarButtonItem ExpandCollapseItem { get; private set; }
         public BarEditItem SearchEditItem { get; private set; }
         public BarItemImageOptions ApplicationButtonImageOptions { get; } = new BarItemImageOptions();
         public object ApplicationButtonDropDownControl { get; set; }
         public int MaxItemId { get; set; }
+        public RibbonPageCategoryAlignment PageCategoryAlignment { get; set; }
+        public RibbonControlStyle RibbonStyle { get; set; }
         public object Images { get; set; }
         public object LargeImages { get; set; }
         public RibbonStatusBar StatusBar { get; set; }
