@@ -26,7 +26,6 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.Common.Classes;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinForms.ExceptionManagement.Classes;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.WinForms.eBook;
@@ -36,7 +35,6 @@ using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.EVRERA.Classes;
 using CrystalDecisions.CrystalReports.Engine;
 using CrystalDecisions.Shared;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.CommonQueries;
 using DevExpress.XtraTreeList.Columns;
 using System.Globalization;
 

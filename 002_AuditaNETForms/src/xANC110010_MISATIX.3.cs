@@ -1,7 +1,6 @@
 using DevExpress.XtraEditors;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinForms.Controles;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -15,11 +14,8 @@ using Microsoft.VisualBasic.CompilerServices;
 using DevExpress.XtraGrid.Views.Grid.ViewInfo;
 using System.Xml;
 using System.Data.OleDb;
-using LORVAVEX.MINETRA.Logic.Model;
 using AuditaNET.Forms.Grupos;
-using LORVAVEX.MINETRA.WinForms.Classes.Excel;
 using System.IO;
-using LORVAVEX.EVRERA.Classes.Tipos.CFDi;
 
 namespace AuditaNET.Forms
 {

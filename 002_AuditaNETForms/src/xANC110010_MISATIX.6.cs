@@ -10,12 +10,10 @@ using DevExpress.XtraPrinting;
 using LORVAVEX.MINETRA;
 using LORVAVEX.MINETRA.Core;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.Logic;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core;
 
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.Reportes;
 
 namespace AuditaNET.Forms
 {

@@ -7,7 +7,7 @@ using DevExpress.XtraGrid.Views.Layout;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using CrystalDecisions.Shared;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
@@ -19,7 +19,6 @@ using System.Xml;
 using System.Web;
 using System.Data.OleDb;
 using Microsoft.Win32;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.Common;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using System.Text.RegularExpressions;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
@@ -32,7 +31,6 @@ using CrystalDecisions.CrystalReports.Engine;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.WinForms.eBook;
-using LORVAVEX.MINETRA.Satelites.Guardata.ComCost.WinForms.GUI.Reports;
 using System.Numerics;
 
 namespace AuditaNET.Forms

@@ -12,29 +12,18 @@ using DevExpress.XtraGrid.Locations;
 using DevExpress.XtraGrid.Views.Layout;
 using DevExpress.XtraGrid.Views.Grid;
 
-using AuditaNET.Code;
 using AuditaNET.Controls;
 using AuditaNET.Properties;
 using Microsoft.Win32.TaskScheduler;
 using Task = System.Threading.Tasks.Task;
 using Action = System.Action;
-using LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms;
 using ClosedXML.Excel;
 using DevExpress.Utils;
 using DevExpress.XtraSplashScreen;
 using DevExpress.XtraVerticalGrid;
 using DevExpress.XtraVerticalGrid.Rows;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.Windows.Forms;
-using LORVAVEX.MINETRA.WinForms.Layout;
-using LORVAVEX.MINETRA.WinForms.Utils;
-using LORVAVEX.MINETRA.Logic;
-using LORVAVEX.MINETRA.Logic.Definition;
-using LORVAVEX.MINETRA.Logic.WinRules;
-using LORVAVEX.MINETRA.Logic.Data.DataTable;
-using LORVAVEX.MINETRA.Logic.Data.DataTableExtension;
-using LORVAVEX.MINETRA.Utils;
-using LORVAVEX.MINETRA.Definition;
 
 
 namespace AuditaNET.Forms

@@ -7,10 +7,8 @@ using DevExpress.XtraGrid.Registrator;
 using DevExpress.XtraGrid.Views.Base;
 using DevExpress.XtraGrid.Views.Grid;
 using LORVAVEX;
-using LORVAVEX.MINETRA.Core.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.Procedimientos;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
@@ -26,7 +24,6 @@ using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using System.Xml.Serialization;
-using static LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CLS_LoadThread;
 
 namespace AuditaNET.Forms
 {

@@ -20,9 +20,6 @@ using DevExpress.XtraPivotGrid;
 using DevExpress.XtraPrinting;
 using DevExpress.XtraSplashScreen;
 
-using LORVAVEX.MINETRA.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Core.EntityObjects;
-using LORVAVEX.MINETRA.Data.BusinessLayer;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.EVRERA.BackgroundTask;

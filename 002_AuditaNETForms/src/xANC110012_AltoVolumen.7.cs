@@ -5,32 +5,13 @@ using ClosedXML.Excel;
 using DevExpress.Utils;
 using DevExpress.XtraBars;
 using DevExpress.XtraGrid.Columns;
-using LORVAVEX.MINETRA.Core.Common.Components;
-using LORVAVEX.MINETRA.Core.Common.Controls;
-using LORVAVEX.MINETRA.Core.Common.Tools;
-using LORVAVEX.MINETRA.Core.Common.UserProfile.BusinessLayer;
-using LORVAVEX.MINETRA.Core.DALComponents.EntityObjects;
-using LORVAVEX.MINETRA.Exceptions;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.Logic;
-using LORVAVEX.MINETRA.Logic.ServicioPAC.Emision;
-using LORVAVEX.MINETRA.Logic.ServicioPAC.Emision.Complementos.Pago;
-using LORVAVEX.MINETRA.Logic.ServicioPAC.Emision.PAC_Fiscal;
-using LORVAVEX.MINETRA.Satelites.ConnectorSat.NET.DataAccess.Interfaces;
-using LORVAVEX.MINETRA.Satelites.ConnectorSat.NET.DataAccess.Resources;
-using LORVAVEX.MINETRA.Satelites.Zalbeno.Public;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.GuardataPasarela.DataAccess;
-using LORVAVEX.MINETRA.Satelites.Procnasa.Core.Logic;
-using LORVAVEX.MINETRA.Satelites.Procnasa.Core.Logic.CFDv33;
-using LORVAVEX.MINETRA.SpreadsheetGear;
 using DALLogic = LORVAVEX.MINETRA.Satelites.GuardataPasarela.DataAccess.DALLogic;
 using ERRORES = LORVAVEX.MINETRA.Satelites.Procnasa.Core.Logic.ERRORES;
-using LORVAVEX.MINETRA.Satelites.Procnasa.Core.Shared.Classes;
 using System.IO.Compression;
 using DevExpress.XtraEditors;
-using static LORVAVEX.MINETRA.Logic.ServicioPAC.Procesos.Cancelar;
 
 
 

@@ -6,37 +6,21 @@ using System.Threading;
 using System.Windows.Forms;
 using DevExpress.XtraEditors;
 using DevExpress.XtraBars;
-using LORVAVEX.MINETRA.Forms;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
-using LORVAVEX.EVRERA.Common;
-using LORVAVEX.EVRERA.EntityObject;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.XML;
-using LORVAVEX.MINETRA.Common;
-using LORVAVEX.EVRERA.Util;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataAccess;
-using LORVAVEX.MINETRA.Data;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.Export;
 using DevExpress.XtraPrinting;
 using System.Diagnostics;
-using LORVAVEX.MINETRA.EntityObject;
 using DevExpress.XtraGrid.Views.Grid;
 using LORVAVEX.EVRERA.BackgroundTask;
 using AuditaNETCore;
-using LORVAVEX.MINETRA.Common.Base;
 using DevExpress.Spreadsheet;
-using LORVAVEX.EVRERA.SDK.CFDI.CFD.smb;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.BalanzaConta;
-using static LORVAVEX.EVRERA.Util.FileManager;
-using LORVAVEX.EVRERA.SDK;
 using DevExpress.Spreadsheet.Functions;
 using DevExpress.Export.Implementation;
 using DevExpress.XtraGrid.Views.Grid.ViewInfo;
-using LORVAVEX.EVRERA.CFD.smb;
-using LORVAVEX.MINETRA.Exceptions;
 
 namespace AuditaNET.Forms
 {

@@ -18,7 +18,7 @@ namespace AuditaNET.Forms
     using LORVAVEX.MINETRA.WinForms;
     using LORVAVEX.MINETRA.WinForms.Common;
     using LORVAVEX.MINETRA.WinForms.eBook;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using System;
     using System.Collections;
     using System.Collections.Generic;

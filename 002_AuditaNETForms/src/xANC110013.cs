@@ -10,14 +10,12 @@ namespace AuditaNET.Forms
     using DevExpress.XtraGrid.Views.Grid.ViewInfo;
     using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
     using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-    using LORVAVEX.MINETRA.CoreLogicLayer.MinetraBLL;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
     using LORVAVEX.MINETRA.WinForms.Common;
     using LORVAVEX.MINETRA.WinForms.Common.Classes;
-    using LORVAVEX.MINETRA.WinForms.eBook.Reports.UI.WF;
     using LORVAVEX.EVRERA.BackgroundTask;
     using LORVAVEX.EVRERA.Controls;
 

@@ -2,27 +2,17 @@
 
 using DevExpress.XtraPivotGrid;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Criteria;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Criteria.Enumeration;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Facade;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Params;
-using LORVAVEX.MINETRA.Entity;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.CriteriaObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.Guardata.WinForms.eBook;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.Presentation.Global;
-using LORVAVEX.EVRERA.Presentation.Util;
-using LORVAVEX.EVRERA.WinForms;
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -1,34 +1,12 @@
 using System.Windows.Forms;
 
 using LORVAVEX.MINETRA;
-using LORVAVEX.MINETRA.CL;
-using LORVAVEX.MINETRA.CL.Satelites.Enumerations.AuditaNET;
-using LORVAVEX.MINETRA.CL.Satelites.Methods.AuditaNET;
-using LORVAVEX.MINETRA.CL.Satelites.Enumerations.Guardata;
-using LORVAVEX.CONSOFTLGC;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.GeneralLogic;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Enumerations;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.WinFormsVB.Controllers;
-using LORVAVEX.MINETRA.Procnasa.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.EntityObjects.gDatos;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.WinFormsVB.Forms;
-using LORVAVEX.CONSOFTLGC.Procnasa;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.EntityObjects.gCatalogos;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.EntityObjects.gSistema;
-using LORVAVEX.MINETRA.Procnasa.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.DataLayer.gCatalogos;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.DataLayer.gDatos;
 using DevExpress.XtraEditors.Repository;
 using DevExpress.XtraEditors;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.BusinessLayer.gDatos;
-using LORVAVEX.MINETRA.Property;
-using NASAINTEL;
-using LORVAVEX.CONSOFTLGC.WinForms;
 
 namespace AuditaNET.Forms
 {

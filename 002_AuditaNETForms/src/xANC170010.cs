@@ -1,7 +1,6 @@
 using System;
 using System.Data;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinForms.Core.EntityObjects;
 using AuditaNET.Properties;
 using AuditaNET.Classes;
 

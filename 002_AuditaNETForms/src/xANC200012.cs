@@ -27,8 +27,6 @@ namespace AuditaNET.Forms {
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-    using LORVAVEX.MINETRA.Services.CFDIService;
-    using LORVAVEX.MINETRA.Services.SATService;
     using LORVAVEX.MINETRA.WinForms;
     using LORVAVEX.MINETRA.WinForms.Common;
     using LORVAVEX.EVRERA;

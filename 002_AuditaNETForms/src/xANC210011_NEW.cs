@@ -17,8 +17,7 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.EVRERA;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.Utils;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace AuditaNET.Forms
 {

@@ -13,7 +13,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;        
+using static LORVAVEX.EVRERA.GLOBAL;        
 using SATDownloaderCore.Classes;
 using System;
 using System.Collections.Generic;

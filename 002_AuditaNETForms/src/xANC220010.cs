@@ -7,15 +7,11 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraEditors.Controls;
 using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraGrid.Columns;
-using LORVAVEX.MINETRA.ReportPresentation;
 using LORVAVEX.MINETRA.CoreFoundation.ABCP.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.ABCP.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Comun;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Restricciones;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Comun;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Restricciones;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using DevExpress.XtraRichEdit.Fields;
 

@@ -3,33 +3,22 @@ using System.ServiceModel;
 using System.ServiceModel.Channels;
 using DevExpress.XtraBars;                      
 using DevExpress.UserSkins;
-using AuditaNET.Actions;
 using DevExpress.XtraEditors;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Grid;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.ITLAAS.EH;
 using LORVAVEX.MINETRA;
-using LORVAVEX.DATA;
 using DevExpress.XtraRichEdit;
 using DevExpress.XtraRichEdit.Export;
 using DevExpress.XtraRichEdit.Model;
 using DevExpress.XtraRichEdit.Utils;
 using DevExpress.XtraRichEdit.API.Native;
-using LORVAVEX.MINETRA.DOC;
 using DevExpress.Utils;
 using System.Net.NetworkInformation;
-using GuardataCore.ConsoftSatelite;
 using System.Data.SqlClient;
-using LORVAVEX.SAT.CFDI;
 using ConnectorSATCore;
 using CFDLib.CFD.v4;
-using CFDLib.CFD;
-using AuditaNetWinforms.AuditaNetWinFormAuxClasses;
 using CFDLib.CFD.v3;
-using AuditaNET.Actions.Conta_AuditaNet;
-using AuditaNET.Reportes;
-using AuditaNET.Actions.Conta_AuditaNet.Utils;
 
 namespace AuditaNET.Forms
 {

@@ -10,22 +10,17 @@ using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraGrid.Columns;
 
 
-using LORVAVEX.MINETRA.Core.DataLayer;
-using LORVAVEX.MINETRA.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Core.Generic;
 
 
-using GuardataCore.BusinessLayer;
 
 
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using DevExpress.XtraEditors;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes;
 using LORVAVEX.EVRERA.Classes;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Auxiliar;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using ClosedXML.Excel;
 

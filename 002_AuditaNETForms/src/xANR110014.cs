@@ -21,7 +21,7 @@ using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace AuditaNET.Forms
 {

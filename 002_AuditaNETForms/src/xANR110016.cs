@@ -21,29 +21,22 @@ using DevExpress.XtraEditors.Base;
 
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.WinForms.Forms;
-using LORVAVEX.MINETRA.CoreFoundation.Enums;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Utilities;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.Common.Classes;
 using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.MINETRA.WinForms.eBook.Forms;
-using LORVAVEX.MINETRA.WinForms.eBook.ResponseObjects;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.Enums;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.Required;
-using LORVAVEX.MINETRA.WinForms.Forms;
-using LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms;
+using static LORVAVEX.EVRERA.GLOBAL;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms;
 using System.Diagnostics;
 
 namespace AuditaNET.Forms

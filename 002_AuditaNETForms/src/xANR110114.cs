@@ -9,14 +9,13 @@ using System.IO;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
-using static LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL;
 
 namespace AuditaNET.Forms
 {
     using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
     using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
     using LORVAVEX.EVRERA.DataAccess;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
@@ -25,9 +24,6 @@ namespace AuditaNET.Forms
     using LORVAVEX.MINETRA.WinForms.eBook;
     using LORVAVEX.MINETRA.WinForms.Common;
     using LORVAVEX.MINETRA.WinForms.Common.Classes;
-    using LORVAVEX.MINETRA.WinForms.Common.DataAccess;
-    using LORVAVEX.MINETRA.WinForms.Common.EntityObjects;
-    using LORVAVEX.MINETRA.WinForms.Common.FacturacionElectronica;
     using DevExpress.XtraBars;
     using System.Data.Common;
 

@@ -8,7 +8,6 @@ namespace AuditaNET.Forms
     using DevExpress.XtraGrid;
     using DevExpress.XtraGrid.Columns;
     using DevExpress.XtraGrid.Views.Grid;
-    using EntityObjects;
     using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
     using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
     using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
@@ -24,7 +23,7 @@ namespace AuditaNET.Forms
     using LORVAVEX.EVRERA.BackgroundTask;
     using LORVAVEX.EVRERA.BusinessLayer;
     using LORVAVEX.EVRERA.Controls;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using System;
     using System.Collections;
     using System.Collections.Generic;

@@ -4,7 +4,6 @@ using System.Data;
 using System.Threading;
 using System.Windows.Forms;
 using AuditaNET.Properties;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.dalvatix.www;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Controls;

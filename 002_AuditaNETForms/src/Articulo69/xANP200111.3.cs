@@ -1,10 +1,5 @@
 using AuditaNET.Forms.Articulo69.Digitalizador;
-using AuditaNET.Forms.Articulo69.Filters;
-using AuditaNET.Forms.Articulo69.Repository;
 using AuditaNETCore;
-using MinetraCore.Core;
-using MinetraCore.Windows;
-using MinetraLogic;
 using DevExpress.Data;
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Columns;

@@ -25,8 +25,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.facturak.www;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.DataLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 #endregion
 

@@ -5,7 +5,7 @@ using System.IO;
 using System.Data;
 
 using LORVAVEX.EVRERA;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Grid;
@@ -13,12 +13,10 @@ using DevExpress.XtraGrid.Views.Base;
 using DevExpress.XtraPrinting.Export;
 
 using DevExpress.XtraPrinting;
-using LORVAVEX.MINETRA.CoreFoundation.CFDV33;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.SATValidator.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;

@@ -10,9 +10,7 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraGrid.Views.Base;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SAT_Central;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Utilities;
 using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraPrinting;
 using DevExpress;

@@ -13,19 +13,11 @@ using LORVAVEX.EVRERA.Controls;
 using DevExpress.XtraEditors.DXErrorProvider;
 using DevExpress.XtraEditors.Repository;
 using DevExpress.XtraGrid.Views.Grid;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Resources.XtraExportHelper;
 using DevExpress.XtraGrid.Columns;
-using LORVAVEX.EVRERA.XtraExportHelper;
 using DevExpress.PivotGrid;
 using ClosedXML.Excel;
-using LORVAVEX.CFDLib.XSD3._2.Maestras;
 using System.Drawing.Drawing2D;
-using LORVAVEX.CFDLib.XSD3._2;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.XtraMessageDialog;
-using LORVAVEX.EVRERA.Controls.Attachments;
-using LORVAVEX.EVRERA.BusinessLogic;
-using LORVAVEX.EVRERA.Controls.Data;
+using static LORVAVEX.EVRERA.GLOBAL;
 using DevExpress.XtraTab;
 
 namespace AuditaNET.Forms.Articulo69

@@ -10,12 +10,10 @@ using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using System.Data;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.Util;
 using System.Threading;
 using System.IO;
 using AuditaNET.Properties;
-using LORVAVEX.MINETRA.CoreFoundation.CoreManager.ClientClasses;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 
 

@@ -4,8 +4,7 @@ using System.Windows.Forms;
 using DevExpress.Utils;
 using DevExpress.XtraEditors;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.LOGIC;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace AuditaNET.Forms.Articulo69
 {

@@ -10,11 +10,8 @@ using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.Presentation.AuditaNET.Wrappers;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.AppCode;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
-using LORVAVEX.MINETRA.Satelites.KORCORE.WinForms.NAP;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.BusinessLayer;
 

@@ -6,18 +6,9 @@ using Ionic.Zip;
 
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.DefaultBooks;
-using LORVAVEX.AUDITANET.CoreFoundation.Forms.Common;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.GUARDATA.CoreFoundation.BusinessLayer;
-using LORVAVEX.GUARDATA.CoreFoundation.EntityObjects;
-using LORVAVEX.AUDITANET.CoreFoundation.BusinessLayer;
-using LORVAVEX.AUDITANET.CoreFoundation.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.eBookUnknownBooks;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.eBookUnknownBooks;
-using LORVAVEX.MINETRA.SAT.CFDI.BusinessLayer;
-using LORVAVEX.MINETRA.RESOURCES.Common;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69;
 

@@ -13,11 +13,9 @@ using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.Data.PivotGrid;
 using System.ServiceModel;
 using DevExpress.XtraEditors.Controls;
-using LORVAVEX.MINETRA.CoreFoundation.Common.Classes;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.BackgroundTask;
 using System.IO;
-using LORVAVEX.EVRERA.Report;
 using System.Diagnostics;
 using LORVAVEX.MINETRA.WinForms.Common.Classes;
 using System.Threading;
@@ -26,7 +24,6 @@ using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Common.Classes.Consulta;
 
 namespace AuditaNET.Forms.Dalnolio
 {

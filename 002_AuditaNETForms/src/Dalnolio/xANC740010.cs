@@ -13,14 +13,11 @@ namespace AuditaNET.Forms.Dalnolio
     using DevExpress.XtraEditors.Controls;
     using LORVAVEX.EVRERA;
     using LORVAVEX.EVRERA.BackgroundTask;
-    using LORVAVEX.MINETRA.Common;
     using LORVAVEX.EVRERA.Controls;
     using DevExpress.XtraBars;
     using System.Text.RegularExpressions;
     using System.Xml.Linq;
     using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
-    using LORVAVEX.EVRERA.BussinesSolution.BusinessLayer;
-    using LORVAVEX.MINETRA.BusinessFoundation.BusinessLayer;
     using AuditaNETCore;
     using DevExpress.XtraGrid.Columns;
 

@@ -19,34 +19,17 @@ using System.Diagnostics;
 using System.IO;
 using DevExpress.XtraTab;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Security.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.Security.BusinessLayer;
 using System.Collections.Generic;
 using System.Text;
 
 using DevExpress.XtraTreeList.Columns;
-using LORVAVEX.MINETRA.Logic;
-using LORVAVEX.MINETRA.Logic.Data;
-using LORVAVEX.MINETRA.Logic.EntityObjects;
-using LORVAVEX.MINETRA.Presentation;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.FilesTransmission;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.FilesTransmission;
 
-using LORVAVEX.GUARDATA.Logic.Bancos;
-using LORVAVEX.GUARDATA.Logic;
-using LORVAVEX.GUARDATA.Presentation;
-using LORVAVEX.GUARDATA.Logic.Data;
 
-using LORVAVEX.GUARDATA.Logic.FilesCertificate.Classes;
 
 using LORVAVEX.EVRERA;
-using AuditaNET.General.Logic;
 using System.Xml.Serialization;
 using CrystalDecisions.Shared;
-using LORVAVEX.GUARDATA.Logic.EntityObjects;
-using LORVAVEX.EVRERA.BusinessLayer.DBTransfer;
 using DevExpress.XtraPivotGrid.ConditionalFormatting;
-using AuditaNET.General;
 
 namespace AuditaNET.Forms.ERP
 {

@@ -1,6 +1,5 @@
 using System.Data;
 using AuditaNET.Classes;
-using AuditaNET.DataLogic.EntityObjects;
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Views.Grid;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
@@ -9,7 +8,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using Oracle.ManagedDataAccess.Client;
 using System;
 using System.Collections.Generic;
@@ -20,20 +19,13 @@ using System.Net.Mail;
 using System.Net.Mime;
 using System.Windows.Forms;
 using System.Xml.Linq;
-using AuditaNET.Forms.Administrativo;
 using CrystalDecisions.CrystalReports.Engine;
 using CrystalDecisions.Shared;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraPrinting;
-using LORVAVEX.MINETRA.CoreFoundation.Abstraction;
-using LORVAVEX.MINETRA.CoreFoundation.Estuder.Abstraction;
-using MinetraReports;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.Functions;
-using AuditaNETCore.BusinessLayer;
-using AuditaNETCore.DataLogic;
 
 namespace AuditaNET.Forms.ERP
 {

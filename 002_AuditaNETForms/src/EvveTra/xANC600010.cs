@@ -8,12 +8,9 @@ using DevExpress.XtraGrid;
 using DevExpress.XtraBars;
 using DevExpress.XtraSplashScreen;
 
-using LORVAVEX.MINETRA.Common.Classes;
-using LORVAVEX.MINETRA.Common.Messages;
 using LORVAVEX.MINETRA.WinForms.Common.Classes;
-using LORVAVEX.MINETRA.WinForms.Common.Messages;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace AuditaNET.Forms.EvveTra
 {

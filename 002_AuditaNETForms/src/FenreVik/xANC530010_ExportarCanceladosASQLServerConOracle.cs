@@ -14,7 +14,7 @@ namespace AuditaNET.Forms.FenreVik
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
     using LORVAVEX.MINETRA.WinForms;
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using Microsoft.VisualBasic;
     using System.Data.SqlClient;
     using System.Data.Odbc;
@@ -22,7 +22,6 @@ namespace AuditaNET.Forms.FenreVik
     using DevExpress.XtraGrid.Views.Grid;
     using DevExpress.XtraPivotGrid;
     using DevExpress.XtraPrinting;
-    using AuditaNET.Forms.Catalogs.Processes;
     using AuditaNET.Forms.SATProcess;
 
     /// <summary>

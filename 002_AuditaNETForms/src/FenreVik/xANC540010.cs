@@ -1,7 +1,5 @@
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.FenreVik.Common;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.FenreVik;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using System;
 using System.Collections.Generic;

@@ -17,13 +17,7 @@ using System.Windows.Forms;
 using Microsoft.Office.Interop.Excel;
 using DevExpress.XtraBars;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinGrids;
-using LORVAVEX.MINETRA.WinForms.xControls;
-using LORVAVEX.ANET.WinForms;
 using AuditaNET;
-using AuditaNet.External;
-using LORVAVEX.AuditaNET.Proxy;
-using LORVAVEX.AuditaNET.Proxy.External;
 
 
 namespace AuditaNET.Forms.Paper

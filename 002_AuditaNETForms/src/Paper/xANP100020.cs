@@ -5,9 +5,7 @@ using System.Windows.Forms;
 using LORVAVEX.MINETRA.CoreFoundation.eBook;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Utilities;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.UTILITIES;
 
 using AuditaNETCore;
 

@@ -7,8 +7,7 @@ using System.Windows.Forms;
 using DevExpress.XtraEditors;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;
-using AuditaNET.Clases.Catalogos;
+using static LORVAVEX.EVRERA.GLOBAL;
 using DevExpress.XtraBars;
 using LORVAVEX.MINETRA.WinForms.Common.Classes;
 

@@ -1,8 +1,7 @@
 using DevExpress.XtraEditors;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.EVRERA;
-using LORVAVEX.EVRERA.GLOBAL;
-using Satelites.SATDownloader.Core.EntityObjects.MetadataManager;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Data;
 using System.Windows.Forms;

@@ -3,7 +3,6 @@ using AuditaNET.Forms;
 using AuditaNET.Properties;
 using AuditaNET.Requester;
 using Ionic.Zip;
-using LORVAVEX.MINETRA.Core.Classes;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;

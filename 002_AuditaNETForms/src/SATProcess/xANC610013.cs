@@ -8,27 +8,17 @@ using System.Linq;
 using System.Windows.Forms;
 using AuditaNET.Classes;
 using AuditaNET.Controls;
-using LORVAVEX.BUSINESSFACADE.eBook;
-using LORVAVEX.MINETRA.Consulter;
 using LORVAVEX.MINETRA.CoreFoundation;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.New.oPoliza;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
-using LORVAVEX.MINETRA.SystemFoundation.Globalization;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.RulesConfigurator.DataAccess;
-using LORVAVEX.RulesConfigurator.EntityObjects.OOPolicies;
-using LORVAVEX.SATWSSAT.DataAccess;
-using LORVAVEX.SATWSSAT.DataAccess.Estructuras;
+using static LORVAVEX.EVRERA.GLOBAL;
 using DevExpress.Utils;
 using DevExpress.XtraTreeList;
 using LORVAVEX.EVRERA.DataAccess.Procesos.BancaElectrónica;
-using LORVAVEX.SATWSSAT.DataAccess.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccess.Responsabilidades;
 
 namespace AuditaNET.Forms.SATProcess
 {

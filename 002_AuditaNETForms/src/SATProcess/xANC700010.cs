@@ -14,11 +14,8 @@ using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
 using DevExpress.XtraEditors;
 using static AuditaNET.Classes.CLS_SATContabilidadElectronica;
-using LORVAVEX.EVRERA.Utility;
-using LORVAVEX.GUARDATA.CoreFoundation;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Data;
 
 namespace AuditaNET.Forms.SATProcess
 {

@@ -9,7 +9,6 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.MonitorSAT;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinForms.GeneralRecords;
 using LORVAVEX.EVRERA.Classes;
 using System;
 using System.Collections.Generic;

@@ -6,14 +6,8 @@ using System.Security.Cryptography.X509Certificates;
 using System.Linq;
 
 using System.Security.Cryptography;
-using Obs;
-using MINETRA.GuardadoDatos.Mensajes;
-using LORVAVEX.MINETRA.Utiles;
 
-using LORVAVEX.GUARDATA;
-using LORVAVEX.MINETRA.CoreFoundation.Estuder.PresentationLayer.Forms;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Sessions;
 using DevExpress.XtraPivotGrid;
 using DevExpress.Data;
 using DevExpress.Data.PivotGrid;
@@ -26,13 +20,9 @@ using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 
 
 
-using LORVAVEX.MINETRA.CoreFoundation.Estuder.PresentationLayer;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Classes.SATWSProcess;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 
-using LORVAVEX.MINETRA.CoreFoundation.Estuder.Procnasa.PresentationLayer;
-using LORVAVEX.MINETRA.CoreFoundation.Estuder.WorkFoundation.Procnasa;
 using AuditaNET.Requester;
 using AuditaNET.Classes;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
@@ -42,14 +32,9 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 
 
 
-using AuditaNET.Classes.Security;
 using System.Xml.Serialization;
 
-using LORVAVEX.MINETRA.Satelites.AuditaNET.CFDI.EntityObjects.CFDXml;
-using LORVAVEX.MINETRA.GuardataCore.SqlStatements;
 using System.Data.SqlClient;
-using AuditaNET.Classes.Certificates;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Bitacora;
 
 namespace AuditaNET.Forms.SATWSProcess
 {

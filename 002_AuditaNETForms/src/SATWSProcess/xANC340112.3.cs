@@ -2,26 +2,13 @@ using System;
 using System.Windows.Forms;
 using DevExpress.Utils;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Enums.eBook;
-using LORVAVEX.MINETRA.CoreFoundation.Emails.EmailLogic;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Enums.Security;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.DataAccess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.eBookExceptions;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Enums;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.AccessSecurity;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.SystemDiagnostics;
 using Ionic.Zip;
 using DevExpress.XtraEditors;
 using System.Net.Mail;
 using LORVAVEX.MINETRA.CoreFoundation.Common;
-using LORVAVEX.MINETRA.CoreFoundation.Common.ExceptionHandling;
-using AuditaNET.Procesos.SATConnect;
-using LORVAVEX.MINETRA.Tray;
 using CrystalDecisions.CrystalReports.Engine;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.AccessSecurity.ManageUser;
-using AuditaNET.Procesos.SATPeriodQuery;
 using DevExpress.XtraPivotGrid;
 
 namespace AuditaNET.Forms.SATWSProcess

@@ -13,7 +13,6 @@ using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraGrid.Views.Base;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Forms.SATWSProcess;
 using DevExpress.XtraSplashScreen;
 using System.Threading;
 using System.Web.Services.Protocols;
@@ -22,7 +21,6 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA;
 using System.Data.SqlClient;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Threads.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using AuditaNET.Forms.SATProcess;
 

@@ -10,19 +10,16 @@ using DevExpress.XtraEditors.Controls;
 using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraSplashScreen;
 using AuditaNET.Classes;
-using LORVAVEX.MINETRA.CoreFoundation.GLOBAL;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Funciones;
 using ConnectorSATCore.EntityObjects.SATWSProcess;
-using AuditaNET.Classes.Facturacion;
 using SATDownloaderCore.Classes;
 using SATDownloaderCore.Entities;
-using AuditaNET.Forms.Procesos;
 
 namespace AuditaNET.Forms.SATWSProcess
 {

@@ -8,8 +8,6 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraWizard;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Devel.Context;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Devel.Extends;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.MonitorSAT;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.BackgroundTask;

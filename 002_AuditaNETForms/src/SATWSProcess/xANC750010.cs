@@ -8,7 +8,6 @@ using DevExpress.XtraEditors.ViewInfo;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Core;
-using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_VerificacionCFDIBAL;
 
 namespace AuditaNET.Forms.SATWSProcess
 {

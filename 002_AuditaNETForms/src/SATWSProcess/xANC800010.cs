@@ -18,18 +18,14 @@ using XS = LORVAVEX.MINETRA.WinForms.UserModeler;
 using XM = LORVAVEX.MINETRA.CoreFoundation.EntityObjects;
 using XU = LORVAVEX.MINETRA.CoreFoundation.eGuardata.EntityObjects.DefaultGuardata;
 using LORVAVEX.EVRERA.Classes;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System.Xml.Linq;
-using LORVAVEX.Application.EBook.Forms.BancoCuentas;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.BancosCuentas;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using AuditaNET.Classes;
 using System.Diagnostics;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.MonitorSAT;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.AnalisisCruzada;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.EfectivoBancos;
 
 namespace AuditaNET.Forms.SATWSProcess
 {

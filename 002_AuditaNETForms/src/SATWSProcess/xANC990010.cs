@@ -10,7 +10,7 @@ using DevExpress.XtraBars;
 using DevExpress.XtraSplashScreen;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;

@@ -12,11 +12,10 @@ using System.Linq;
 // Base
 using LORVAVEX.EVRERA;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.DataAccess.SQLBuilder;
 
 // BackgroundTask
 using LORVAVEX.EVRERA.BackgroundTask;

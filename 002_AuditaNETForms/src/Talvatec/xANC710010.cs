@@ -2,15 +2,12 @@ using DevExpress.XtraEditors.Controls;
 using LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.eBook.Logic.BusinessClasses;
-using LORVAVEX.MINETRA.eBook.Reports.Factory;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.Minetra.Data;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA.BusinessLayer;
 using System;
 using System.Data;
@@ -23,7 +20,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.eBook.Common.Entities;
 
 namespace AuditaNET.Forms.Talvatec
 {

@@ -5,23 +5,13 @@ using System.IO;
 using System.Windows.Forms;
 using DevExpress.XtraEditors;
 using DevExpress.XtraPrinting;
-using LORVAVEX.ANC.CFDLib;
-using LORVAVEX.ANC.ConnectorSAT;
-using LORVAVEX.ANC.ConnectorSAT.CFDI33;
-using LORVAVEX.ANC.ConnectorSAT.ConnectorSATWSCore;
-using LORVAVEX.MINETRA.Business.Services;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessEntityBase;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessFinders;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Enums;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 #endregion
-using LORVAVEX.ANC.CFDLib.DeferredPayroll;
-using LORVAVEX.ANC.WebService.ANC3VES.ANC3VESService;
 using DevExpress.XtraRichEdit.Model;
 namespace AuditaNET.Forms.Talvatec
 {

@@ -8,16 +8,10 @@ using LORVAVEX.MINETRA.WinForms;
 using DevExpress.XtraBars;
 using DevExpress.Skins;
 using DevExpress.LookAndFeel;
-using LORVAVEX.MINETRA.CoreFoundation.Base;
 using LORVAVEX.MINETRA.CoreFoundation.eBook;
-using LORVAVEX.MINETRA.Legend.eBook;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Business;
-using LORVAVEX.MINETRA.CoreFoundation.SAFE;
 using LORVAVEX.MINETRA.CoreFoundation;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.MINETRA.WinForms.Grids.GridTreeList;
-using LORVAVEX.MINETRA.WinForms.Grids.GridView;
+using static LORVAVEX.EVRERA.GLOBAL;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid;
 using DevExpress.XtraGrid.Views.Grid;
@@ -26,15 +20,12 @@ using DevExpress.XtraGrid.Views.Grid.ViewInfo;
 using DevExpress.XtraEditors.DXErrorProvider;
 
 using ClosedXML.Excel;
-using LORVAVEX.MINETRA.WinForms.Navigator;
 using System.Runtime.ConstrainedExecution;
 
 using DevExpress.XtraVerticalGrid.Rows;
 using DevExpress.Utils;
 using DevExpress.Data;
 using DevExpress.XtraPivotGrid;
-using CFDLib.v3_3;
-using CFDLib.v3_3.SAT;
 
 
 using ConnectorSATCore;
@@ -43,11 +34,9 @@ using DevExpress.XtraEditors.Mask;
 using CrystalDecisions.CrystalReports.Engine;
 using DevExpress.XtraPivotGrid.Localization;
 using System.Web;
-using AuditaNET.Forms.Gdatta;
 using DevExpress.XtraGrid.Views.Layout;
 
 using DevExpress.Xpo.DB.Helpers;
-using LORVAVEX.MINETRA.CoreFoundation.SAFE.DevExpress;
 using DevExpress.Printing.ServiceModel;
 using DevExpress.Charts.Native;
 using DevExpress.XtraPivotGrid.Printing;
@@ -58,15 +47,9 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 
 using System.Security.Cryptography;
 using System.ServiceModel.Dispatcher;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.SAT;
 using System.Runtime.Remoting;
 
-using GuardataCore.SistemaPrincipal.Busines.Entity;
-using CFDLib.v3_3.Concept.Regimen;
-using CFDLib.v3_3.SAT_Nomina.Comprobante.Concepto.Regimen;
 using System.Windows.Forms.VisualStyles;
-using LORVAVEX.Consoft.Forms.Bancos;
-using ConsoftData.Business;
 using System.Management;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using System.CodeDom.Compiler;

@@ -9,7 +9,6 @@ using System.Text.RegularExpressions;
 using System.Threading;
 using System.Windows.Forms;
 using CrystalDecisions.CrystalReports.Engine;
-using LORVAVEX.MINETRA.CoreFoundation.Core;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
@@ -20,7 +19,6 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.Guardata.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.eBook;
@@ -29,8 +27,6 @@ using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.EntityObjects;
-using LORVAVEX.EVRERA.WinForms;
-using Static;
 
 namespace AuditaNET.Forms.Talvatec
 {

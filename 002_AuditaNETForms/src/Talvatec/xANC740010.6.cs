@@ -1,8 +1,5 @@
 namespace AuditaNET.Forms.Talvatec
 {
-    using AuditaNET.Forms.Talvatec.Reports.NominaPortrait;
-    using AuditaNET.Forms.NominaPortrait;
-    using AuditaNET.Forms.Views.TimeBox;
     using ClosedXML.Excel;
     using DevExpress.Dashboard.Data;
     using DevExpress.Pdf.Xmp;
@@ -12,20 +9,9 @@ namespace AuditaNET.Forms.Talvatec
     using DevExpress.XtraEditors.Controls;
     using Ionic.Zip;
     using Microsoft.Win32.TaskScheduler;
-    using LORVAVEX.MINETRA.Security.ClearData;
-    using LORVAVEX.MINETRA.Security.CriptoSigner;
-    using LORVAVEX.MINETRA.Security.Especial;
-    using LORVAVEX.MINETRA.Security.PublicCore;
-    using LORVAVEX.MINETRA.Utility.Crypto;
-    using LORVAVEX.MINETRA.Utility.FileTools;
-    using LORVAVEX.MINETRA.Utility.GlobalFunctions;
-    using LORVAVEX.MINETRA.Utility.ProgressBarForm;
     using LORVAVEX.MINETRA.WinForms;
     using LORVAVEX.EVRERA.BackgroundTask;
-    using LORVAVEX.EVRERA.CLS_TaskScheduler;
-    using LORVAVEX.EVRERA.CLS_TaskScheduler.Classes;
-    using LORVAVEX.EVRERA.GLOBAL;
-    using LORVAVEX.EVRERA.RBAC.Views;
+    using static LORVAVEX.EVRERA.GLOBAL;
     using Oracle.ManagedDataAccess.Client;
     using System;
     using System.Data;
@@ -34,13 +20,7 @@ namespace AuditaNET.Forms.Talvatec
     using System.Windows.Forms;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes;
-    using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.FikDataAccess;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
-    using LORVAVEX.MINETRA.Satelites.Lorvavex.Core.BusinessLayer;
-    using LORVAVEX.MINETRA.Satelites.Lorvavex.Core.Classes;
-    using LORVAVEX.MINETRA.Satelites.Lorvavex.Core.FikDataAccess;
-    using LORVAVEX.EVRERA.CLS_TaskScheduler.Core.BusinessLayer;
-    using LORVAVEX.EVRERA.CLS_TaskScheduler.Core.FikDataAccess;
 
     public partial class xANC740010 : eBookGeneralRibbonForm
     {

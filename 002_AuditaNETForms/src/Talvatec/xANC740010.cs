@@ -18,12 +18,9 @@ using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinForms.eReports;
-using LORVAVEX.MINETRA.WinForms.MessageBoxs;
-using LORVAVEX.MINETRA.CoreFoundation.eReports.BusinessLayer;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.Data;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
@@ -31,20 +28,14 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.BackgroundTask;
 using System.Xml.Serialization;
-using LORVAVEX.EVRERA.Enums;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.WinForms.eBook;
-using LORVAVEX.EVRERA.Com;
 
-using MST.SAT.CFDI;
-using LORVAVEX.MINETRA.WinForms.Files;
-using LORVAVEX.MINETRA.WinForms.eDocuments;
 
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.eReports;
 
 namespace AuditaNET.Forms.Talvatec
 {

@@ -12,8 +12,6 @@ using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.BackgroundTask;
 
-using LORVAVEX.ConsoftPresentation.Controles.Forms;
-using LORVAVEX.ConsoftPresentation.Base;
 
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
@@ -31,7 +29,6 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 
 using Microsoft.Win32.TaskScheduler;
 
-using LORVAVEX.MINETRA.WinForms.eBook.SatComprobanteMasivo;
 using System.Threading;
 
 using CrystalDecisions.CrystalReports.Engine;

@@ -2,7 +2,6 @@ using System;
 using System.Data;
 #region [MINETRA]
 using LORVAVEX.MINETRA.CoreFoundation;
-using LORVAVEX.MINETRA.CoreFoundation.Exceptions;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
@@ -13,7 +12,7 @@ using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.Satelites;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using DevExpress.XtraGrid.Views.Grid;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.BackgroundTask;

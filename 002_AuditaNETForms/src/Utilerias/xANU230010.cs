@@ -6,8 +6,6 @@ using System.Windows.Forms;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.Interfaces;
-using LORVAVEX.MINETRA.Foundation.Shared;
-using LORVAVEX.MINETRA.Foundation.Utils;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.EVRERA.BackgroundTask;
@@ -15,8 +13,6 @@ using LORVAVEX.EVRERA.Controls;
 using DevExpress.XtraBars;
 using DevExpress.XtraEditors.Controls;
 using DevExpress.XtraGrid.Columns;
-using LORVAVEX.MINETRA.Foundation.Database;
-using static LORVAVEX.MINETRA.Foundation.Utils.Extensions;
 
 
 namespace AuditaNET.Forms.Utilerias

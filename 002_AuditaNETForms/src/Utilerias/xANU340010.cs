@@ -3,16 +3,14 @@ using System.Text;
 using System.Windows.Forms;
 
 using LORVAVEX.MINETRA;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.MINETRA.LOGIC;
 
 using DevExpress.XtraBars;
 using DevExpress.Utils.Menu;
 
 using AuditaNET.Forms;
-using AuditaNETCore.Functions;
 
 namespace AuditaNET.Forms.Utilerias
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
 using System.Data;
-using LORVAVEX.MINETRA.BSE.Entities;
 using LORVAVEX.EVRERA.DataAccess;
 using System.Windows.Forms;
 using System.IO;

@@ -1,5 +1,4 @@
 using DevExpress.XtraEditors;
-using LORVAVEX.MINETRA.CoreFoundation.ConsoftLogic;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;

@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Utilities;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess;
@@ -19,8 +18,6 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.EVRERA;
 using CFDLib.Entities;
 using Nomina12Entity = CFDLib.Entities.Complementos.Nomina12.NominaEntity;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.FacturasElectronicas;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 
 namespace AuditaNET.Classes

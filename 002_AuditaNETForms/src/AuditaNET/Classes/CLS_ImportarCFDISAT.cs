@@ -5,15 +5,11 @@ using System.Windows.Forms;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ProcnasaCFDData;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess;
-using LORVAVEX.MINETRA.Auditanet.Study.DataLayer;
-using ConnectorSATCore.SAT.Entities.SATControlProcesos;
 using ConnectorSATCore;
 using System.IO;
-using AuditaNET.Classes.CFDI.CFD;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 
 namespace AuditaNET.Classes

@@ -1,7 +1,6 @@
 using DevExpress.XtraSplashScreen;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP;
-using LORVAVEX.EVRERA.GLOBAL;
-using AuditaNET.Classes.Common;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP;

@@ -15,7 +15,6 @@ using AuditaNET.Forms.Paper;
 using AuditaNET.Forms.Dalnolio;
 using AuditaNET.Forms.FenreVik;
 using AuditaNET.Forms.EvveTra;
-using AuditaNET.Forms.Graficas;
 
 namespace AuditaNET.Classes
 {

@@ -23,7 +23,7 @@ using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.MINETRA.WinForms.eBook.Forms;
 using LORVAVEX.MINETRA.WinForms.eBOOK;
 using LORVAVEX.EVRERA.Classes;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace AuditaNET.Classes
 {

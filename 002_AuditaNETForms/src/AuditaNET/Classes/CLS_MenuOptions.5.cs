@@ -11,15 +11,11 @@ using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraGrid.Columns;
 
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.MINETRA.WinForms.Estudiantes;
 using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.MINETRA.WinForms.eBOOK;
 using LORVAVEX.MINETRA.WinForms.Common;
-using LORVAVEX.MINETRA.WinForms.Classes;
 
-using LORVAVEX.MINETRA.WinForms.ConfigurationForms;
 
-using LORVAVEX.MINETRA.WinForms.ListForms;
 using LORVAVEX.MINETRA.WinForms.eBook.Forms;
 
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
@@ -27,24 +23,16 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
 
-using LORVAVEX.MINETRA.CoreFoundation.Estudiantes.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Common.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.AuditaNET.BusinessLayer.Principales;
-using LORVAVEX.MINETRA.CoreFoundation.AuditaNET.BusinessLayer.ConfiguracionComprobantes;
-using LORVAVEX.MINETRA.CoreFoundation.AuditaNET.EntityObjects;
 using Complements = LORVAVEX.MINETRA.CoreFoundation.AuditaNET.EntityObjects.Complements;
-using LORVAVEX.MINETRA.CoreFoundation.AuditaNET.EntityObjects.Complements;
 using gMaestra = LORVAVEX.MINETRA.CoreFoundation.AuditaNET.EntityObjects;
-using LORVAVEX.MINETRA.Utils;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.GastosComprobados;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using gcProveedor = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.GastosComprobados.CLS_gcProveedor_Info;
 using gcCuentaContable = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.GastosComprobados.CLS_gcCuentaContable_Info;
 using gcCuentaContableFolio = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.GastosComprobados.CLS_gcCuentaContableFolio_Info;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.DefinicionComprobantes;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
 using Guardata = LORVAVEX.MINETRA.CoreFoundation.Guardata;
 using Guardata_Entities = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
@@ -57,36 +45,23 @@ using AuditaNET_DataLayer = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using Tickets = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Tickets;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms;
 using gMaestraInfo = LORVAVEX.MINETRA.Satelites.AuditaNET;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SAP;
 using AuditaNET.Forms.Paper;
 using AuditaNET.Forms.SATProcess;
 using Estuder_BusinessLayer = LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SAP;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess;
-using AuditaNET.Reportes;
 using CrystalDecisions.Windows.Forms;
-using Estuder;
 
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Controls;
-using static LORVAVEX.MINETRA.Satelites.AuditaNET.ResultCode;
 
 using AuditaNET.Forms;
 using Microsoft.Win32;
 using System.Net.Sockets;
-using LORVAVEX.MINETRA.Utils.Classes;
-using LORVAVEX.MINETRA.WinForms.Controls;
 
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Clasificacion;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Projects;
 using ConsoftData = LORVAVEX.MINETRA.CoreFoundation.Data;
 
 using System.Diagnostics.Eventing.Reader;
-using LORVAVEX.MINETRA.CoreFoundation.Estudiantes.BusinessLayer;
-using LORVAVEX.MINETRA.Core.Principal.Application;
 using LORVAVEX.EVRERA.Classes;
-using LORVAVEX.MINETRA.Core.Principal.WinFoundation.ExternalApplication;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.AuditaNET;
 using System.Linq;
 
 

@@ -1,6 +1,4 @@
-using AuditaNET.Classes.Reports;
 using AuditaNET.Forms;
-using AuditaNET.Forms.Reports;
 using AuditaNET.Properties;
 using DevExpress.Printing;
 using System;
@@ -20,8 +18,7 @@ using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.EVRERA.CORE.EntityObjects;
 using LORVAVEX.EVRERA.Forms;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.Globalization;
+using static LORVAVEX.EVRERA.GLOBAL;
 using AuditaNET.Forms.Articulo69;
 using AuditaNET.Forms.SATWSProcess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
@@ -30,7 +27,6 @@ using CrystalDecisions.CrystalReports.Engine;
 using LORVAVEX.MINETRA.CoreFoundation.eBook;
 using LORVAVEX.EVRERA.Classes;
 using AuditaNET.Forms.Clasificaciones;
-using AuditaNET.Classes.SharedUtils;
 
 namespace AuditaNET.Classes
 {

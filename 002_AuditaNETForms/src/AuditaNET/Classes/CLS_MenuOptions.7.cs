@@ -18,11 +18,9 @@ using LORVAVEX.MINETRA;
 using LORVAVEX.MINETRA.Core;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Global;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.PHPScraper;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
@@ -33,11 +31,9 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.eBook;
-using LORVAVEX.MINETRA.WinForms.Graphics;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.EntityObjects;
-using LORVAVEX.EVRERA.Global;
 
 namespace AuditaNET.Classes
 {

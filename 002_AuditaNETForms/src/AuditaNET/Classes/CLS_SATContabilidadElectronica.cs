@@ -3,12 +3,10 @@ using System.Collections.Generic;
 using System.Data;
 using System.Net;
 using System.Windows.Forms;
-using mshtml;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ContabilidadElectronica;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ContabilidadElectronica;
 using ClosedXML.Excel;
 using System.IO;
 

@@ -15,10 +15,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 
-using AuditaNET.Authenticator;
-using AuditaNET.Downloader;
 using AuditaNET.Requester;
-using AuditaNET.Verifier;
 using SOAP = LORVAVEX.EVRERA.BusinessLayer.CLS_WebService.SOAP;
 using System.Linq;
 

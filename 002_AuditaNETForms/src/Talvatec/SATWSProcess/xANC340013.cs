@@ -4,7 +4,6 @@ using System.Linq;
 using System.Windows.Forms;
 using System.Diagnostics;
 using DevExpress.XtraPrinting;
-using LORVAVEX.MINETRA.CoreFoundation.Utilities;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
