@@ -23,7 +23,6 @@ namespace AuditaNET.Forms
         private List<CLS_VerifyProyectsBAL.Business> ListBusinesses;
         int NumPag;
         #region "CONTROLES"
-        private LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash LoadingSplash;
         private CLS_BackgroundCallBack callback2;
         private IContainer components;
         #endregion
@@ -492,9 +491,5 @@ namespace AuditaNET.Forms
         private DevExpress.XtraEditors.LabelControl UltimaPaglabelControl;
         private DevExpress.XtraEditors.LabelControl PagActuallabelControl;
         private DevExpress.XtraEditors.LabelControl ProyectolabelControl;
-        DataTable dtFacturasImpuestos;
-        private List<string> columnasNuevas;
-        DataTable TAXAS;
-        string FileName;
     }
 }

@@ -55,7 +55,6 @@ namespace AuditaNET.Forms
             InitializeComponent();
         }
         // Obtiene los eventos de gmaestra
-        private List<CLS_gMaestraInfo> m_gMaestraList;
 
         // Bussines clases
         private CLS_gMaestraSAT_BAL m_gMaestraBAL;
@@ -73,16 +72,13 @@ namespace AuditaNET.Forms
         private string RfcReceptorAnt = string.Empty;
         private string FolioFiscalAnt = string.Empty;
         private List<CLS_gMaestraInfo> m_gMaestraListAux;
-        private List<CLS_VerifyProyectsBAL.Business> ListBusinesses;
         private int paginas;
-        private int NumPag;
         private string ProyectoAnt = string.Empty;
         private string FileName = string.Empty;
         private CTRL_LoadingSplash LoadingSplash = null;
         private CLS_BackgroundCallBack callback;
         public bool IsSplashVisible { get; set; } = false;
 
-        private CLS_BackgroundCallBack callback2;
 
         #endregion
 
@@ -591,11 +587,8 @@ namespace AuditaNET.Forms
             PaginadopanelControl.Enabled = true;
         }
 
-        private System.ComponentModel.IContainer components;
         internal DevExpress.XtraBars.Ribbon.RibbonPage RibbonPage1;
         private DevExpress.XtraEditors.SplitContainerControl splitContainerControl1;
-        internal DevExpress.XtraGrid.GridControl ImportGrid2Control1;
-        internal DevExpress.XtraGrid.Views.Grid.GridView ImportGrid1View;
         internal DevExpress.XtraGrid.Columns.GridColumn IdGridColumn;
         internal DevExpress.XtraGrid.Columns.GridColumn OrigenGridColumn;
         internal DevExpress.XtraGrid.Columns.GridColumn SerieGridColumn;
@@ -680,16 +673,13 @@ namespace AuditaNET.Forms
         private DevExpress.XtraEditors.PanelControl PaginadopanelControl;
         private DevExpress.XtraEditors.TextEdit textEdit1;
         private DevExpress.XtraEditors.LabelControl labelControl11;
-        private DevExpress.XtraEditors.LabelControl UltimaPaglabelControl;
         private DevExpress.XtraEditors.LabelControl labelControl9;
-        private DevExpress.XtraEditors.LabelControl PagActuallabelControl;
         private DevExpress.XtraEditors.LabelControl labelControl7;
         private DevExpress.XtraEditors.SimpleButton NEXTsimpleButton;
         private DevExpress.XtraEditors.SimpleButton BACKsimpleButton;
         private DevExpress.XtraEditors.LabelControl labelControl12;
         private DevExpress.XtraEditors.CheckedComboBoxEdit OrigencheckedComboBoxEdit;
         private DevExpress.XtraEditors.CheckedComboBoxEdit ProyectcheckedComboBoxEdit;
-        private DevExpress.XtraEditors.LabelControl ProyectolabelControl;
         private DevExpress.XtraEditors.LabelControl labelControl8;
     }
 }

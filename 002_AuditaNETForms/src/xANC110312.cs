@@ -74,7 +74,6 @@ namespace AuditaNET.Forms
         CTRL_LoadingSplash LoadingSplash = null;
         int DataSetCounter;
 
-        private IContainer components;
         internal RibbonPage RibbonPage1;
         private SplitContainerControl splitContainerControl1;
         internal GridControl ImportGrid2Control1;

@@ -42,7 +42,6 @@ namespace AuditaNET.Forms
         #region StarterVariables
 
         public int SesionId { get; set; }
-        public enum SatelliteType{AuditaNET, Guardata}
 
         public bool m_IsCancelledVisible { get; set; }
         public SatelliteType CurrentSatellite { get; set; }

@@ -262,7 +262,7 @@ namespace AuditaNET.Forms.Articulo69
 
                         // The status change goes to the table of the article currently shown; both
                         // BAL objects exist, but only one is used.
-                        if (CurrentArticle == ArticleType.Art_69)
+                        if (CurrentArticle == ArticleType.Articulo69)
                             BAL69.CambiarEstatusInvestigacion(Ids, Estatus);
                         else
                             BAL69B.CambiarEstatusInvestigacion(Ids, Estatus);
@@ -270,7 +270,7 @@ namespace AuditaNET.Forms.Articulo69
 
                         // History is written from the rows read back after the update, so each
                         // entry records the status as stored.
-                        foreach (DataRow item in (CurrentArticle == ArticleType.Art_69 ? BAL69.GetListaRFCById(Ids) : BAL69B.GetListaRFCById(Ids)).Rows)
+                        foreach (DataRow item in (CurrentArticle == ArticleType.Articulo69 ? BAL69.GetListaRFCById(Ids) : BAL69B.GetListaRFCById(Ids)).Rows)
                         {
                             Info.RFC = item["RFC"].ToString();
                             Info.Estatus = item["EstatusInvestigacion"].ToString();
@@ -339,7 +339,7 @@ namespace AuditaNET.Forms.Articulo69
                         CLS_Articulo69B_BAL BAL69B = new CLS_Articulo69B_BAL();
 
 
-                        if (CurrentArticle == ArticleType.Art_69)
+                        if (CurrentArticle == ArticleType.Articulo69)
                             BAL69.CambiarEstatusInvestigacion(Ids, Estatus);
                         else
                             BAL69B.CambiarEstatusInvestigacion(Ids, Estatus);
@@ -347,9 +347,9 @@ namespace AuditaNET.Forms.Articulo69
 
                         //Obtenemos los 69 nuevamente
                         if (dtBOLETINADOS != null && dtBOLETINADOS.Rows.Count > 0)
-                            dtFACTURAS = BAL69.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Art_69 ? 0 : 1, comboBoxEditorigenindividual.SelectedIndex, false);
+                            dtFACTURAS = BAL69.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Articulo69 ? 0 : 1, comboBoxEditorigenindividual.SelectedIndex, false);
 
-                        dtRFCsInternos = CurrentArticle == ArticleType.Art_69 ? BAL69.GetListaRFC(RFC) : BAL69B.GetListaRFC(RFC);
+                        dtRFCsInternos = CurrentArticle == ArticleType.Articulo69 ? BAL69.GetListaRFC(RFC) : BAL69B.GetListaRFC(RFC);
 
 
                         if (ValidarDatatable)
@@ -443,7 +443,7 @@ namespace AuditaNET.Forms.Articulo69
             };
             // Only one field list is sent; Art_69 returns after its loop, every other article uses
             // the 69-B list.
-            if (this.CurrentArticle == ArticleType.Art_69)
+            if (this.CurrentArticle == ArticleType.Articulo69)
             {
                 foreach (string text in camposArticulos69)
                 {
@@ -585,7 +585,7 @@ namespace AuditaNET.Forms.Articulo69
                     if (dtBOLETINADOS != null)
                     {
                         if (dtBOLETINADOS.Rows.Count > 0)
-                            dtFACTURAS = BAL.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Art_69 ? 0 : 1, comboBoxEditOrigen.SelectedIndex, false);
+                            dtFACTURAS = BAL.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Articulo69 ? 0 : 1, comboBoxEditOrigen.SelectedIndex, false);
 
 
                     }
@@ -661,16 +661,6 @@ namespace AuditaNET.Forms.Articulo69
             return "'" + (value ?? string.Empty).Replace("'", "''") + "'";
         }
 
-        public enum ArticleType
-        {
-            Art_69,
-            Art_69_B
-        }
 
-        public enum VerRelacionType
-        {
-            Yes,
-            No
-        }
     }
 }

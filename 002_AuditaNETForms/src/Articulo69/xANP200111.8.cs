@@ -56,7 +56,7 @@ namespace AuditaNET.Forms.Articulo69
                     RFCs = "''";
                 }
 
-                if(CurrentArticle == ArticleType.Article69)
+                if(CurrentArticle == ArticleType.Articulo69)
                 {
                     clsVerificacion.Articulo = "69";
                 }
@@ -172,7 +172,7 @@ namespace AuditaNET.Forms.Articulo69
             CLS_HistorialVerificacionArticulo69BAL historialVerificacion = new CLS_HistorialVerificacionArticulo69BAL();
 
             string Article = string.Empty;
-            if (CurrentArticle == ArticleType.Article69)
+            if (CurrentArticle == ArticleType.Articulo69)
             {
                 Article = "69";
             }
@@ -225,7 +225,7 @@ namespace AuditaNET.Forms.Articulo69
                     _dsVALIDATIONS = new System.Data.DataSet("ARTICULO69");
                     // The result table layout depends on the article. The invoice table layout is
                     // the same for both articles.
-                    _dtBOLETINADOS = CurrentArticle == ArticleType.Article69 ? clsArticulo69.CreateDefaultResultTableStructureArticulo69() :
+                    _dtBOLETINADOS = CurrentArticle == ArticleType.Articulo69 ? clsArticulo69.CreateDefaultResultTableStructureArticulo69() :
                         clsArticulo69B.CreateDefaultResultTableStructureArticulo69B();
                     _dtFACTURAS = clsArticulo69B.CreateDefaulFacturas();
 
@@ -380,7 +380,7 @@ namespace AuditaNET.Forms.Articulo69
                 dtTipoArticulo.Columns.Add("Articulo");
 
                 System.Data.DataRow drTipoArticulo = dtTipoArticulo.NewRow();
-                if (CurrentArticle == ArticleType.Article69)
+                if (CurrentArticle == ArticleType.Articulo69)
                 {
                     drTipoArticulo["Articulo"] = "69";
                 }
@@ -405,7 +405,7 @@ namespace AuditaNET.Forms.Articulo69
                 {
                     // The two branches copy different column sets. Columns not copied stay empty
                     // and are later filled with ".".
-                    if (CurrentArticle == ArticleType.Article69)
+                    if (CurrentArticle == ArticleType.Articulo69)
                     {
                         foreach (System.Data.DataRow row in drValidados)
                         {
@@ -760,7 +760,7 @@ namespace AuditaNET.Forms.Articulo69
                     LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo clunsederInfo = ClsConf.GetConfig();
 
                     string MessageMail = string.Format("{0}{1}{2}", Message, Environment.NewLine, TextError);
-                    string Mensaje = CurrentArticle == ArticleType.Article69 ? "Reporte de Estados de RFCs bajo el Articulo 69" :
+                    string Mensaje = CurrentArticle == ArticleType.Articulo69 ? "Reporte de Estados de RFCs bajo el Articulo 69" :
                         "Reporte de Estados de RFCs bajo el Articulo 69B";
 
                      System.Collections.Generic.List<string> lstMail = new System.Collections.Generic.List<string>();

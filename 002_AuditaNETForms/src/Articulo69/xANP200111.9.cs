@@ -30,7 +30,7 @@ namespace AuditaNET.Forms.Articulo69
             string Articulo = string.Empty;
             switch (this.CurrentArticle)
             {
-                case ArticleType.Art69:
+                case ArticleType.Articulo69:
                     Articulo = "Articulo 69";
                     break;
                 default:
@@ -320,7 +320,7 @@ namespace AuditaNET.Forms.Articulo69
             foreach (DataRow dr1 in dtRFCResult.Rows)
             {
                 //Se hace la llamada a la BBDD para traer la consulta registrada
-                DataTable DtEstatusRFC = CurrentArticle == ArticleType.Art69 ? cls_ConsultaSAT.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex) : cls_ConsultaSATB.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex);
+                DataTable DtEstatusRFC = CurrentArticle == ArticleType.Articulo69 ? cls_ConsultaSAT.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex) : cls_ConsultaSATB.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex);
                 if (DtEstatusRFC != null)
                 {
                     if (dtRFCConsulta == null)

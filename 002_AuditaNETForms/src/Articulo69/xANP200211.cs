@@ -55,9 +55,6 @@ namespace AuditaNET.Forms.Articulo69
         /// article is checked, which origin filter is selected first, and whether verification
         /// starts by itself.
         /// </summary>
-        public enum ArticleType { Articulo69, Articulo69B }
-        public enum OriginType { General, Individual }
-        public enum AutoStart { No, Yes }
 
         public ArticleType CurrentArticle { get; set; }
         public AutoStart AutoVerify { get; set; }
@@ -86,7 +83,6 @@ namespace AuditaNET.Forms.Articulo69
         private int Total_Encontrado = 0;
         private bool VerificacionFinalizada = false;
 
-        private IContainer components;
         private BarButtonItem barButtonItem6;
         internal ImageCollection LargeImageCollection;
         private RibbonPage PrincipalRibbonPage;

@@ -208,24 +208,7 @@ namespace AuditaNET.Forms.Articulo69
         private DevExpress.XtraBars.BarButtonItem barButtonItem4;
         private DevExpress.XtraBars.BarLargeButtonItem barLargeButtonItem1;
 
-        public enum ArticleType
-        {
-            Articulo69,
-            Articulo69B
-        }
 
-        public enum AutoStart
-        {
-            No,
-            Yes
-        }
-        public enum OriginType
-        {
-            All,
-            CFDI,
-            Guardata,
-            Manual
-        }
         public ArticleType CurrentArticle { get; set; }
         public AutoStart AutoVerify { get; set; }
         public OriginType Origin { get; set; }

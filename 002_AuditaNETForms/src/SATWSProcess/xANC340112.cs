@@ -197,7 +197,6 @@ namespace AuditaNET.Forms.SATWSProcess
 		private LayoutControlItem layoutControlItem26;
 		private EmptySpaceItem emptySpaceItem7;
 
-		private System.ComponentModel.IContainer components = null;
 
 		public xANC340112()
 		{

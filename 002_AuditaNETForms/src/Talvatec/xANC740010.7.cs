@@ -18,20 +18,5 @@ namespace AuditaNET.Forms.Talvatec
 {
     public partial class xANC740010 : eBookGeneralRibbonForm
     {
-        /// <summary>
-        /// The two kinds of satellite data source this window can work with; code that branches on
-        /// it must handle both members.
-        /// </summary>
-        public enum SatelliteType
-        {
-            /// <summary>
-            /// Data kept in a Guardata satellite.
-            /// </summary>
-            Guardata,
-            /// <summary>
-            /// Data kept in an AuditaNET satellite.
-            /// </summary>
-            AuditaNET
-        }
     }
 }

@@ -77,9 +77,6 @@ namespace AuditaNET.Classes
         Boolean ExpiredTime;
 
         int DataSetCounter;
-        double ProgressAmount;
-        double ProgressCounter;
-        double ProgressCounterBack;
 
         /// <summary>
         /// Chooses between overwrite and bulk import and runs it at construction. T of 0 selects

@@ -36,7 +36,6 @@ namespace AuditaNET.Classes
 {
     public partial class CLS_MenuOptions : BaseMenuOptions
     {
-        LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash LoadingSplash;
 
         /// <summary>
         /// Satellite rule, shared by the sibling methods: a null or empty list, or "1", selects
@@ -730,10 +729,6 @@ namespace AuditaNET.Classes
         {
             performForm(new xANC110011());
         }
-
-        private static NamedPipeClientStream ClientStream;
-
-        public const string Server = "ConnectionServer";
 
         /// <summary>
         /// Runs headless under a parent process that owns the "ConnectionServer" named pipe.

@@ -69,7 +69,6 @@ namespace AuditaNET.Classes
 {
     public partial class CLS_MenuOptions : BaseMenuOptions
     {
-        LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash LoadingSplash;
 
         #region metodos
 

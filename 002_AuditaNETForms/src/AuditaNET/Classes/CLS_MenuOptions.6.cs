@@ -484,27 +484,6 @@ namespace AuditaNET.Classes
         }
 
         /// <summary>
-        /// Encierra un argumento entre comillas para la linea de comandos.
-        /// </summary>
-        private static string QuoteArgument(string value)
-        {
-            // A null or empty value still produces a quoted empty argument, so the positions of
-            // the later arguments do not shift.
-            if (string.IsNullOrEmpty(value))
-            {
-                return "\"\"";
-            }
-            // Backslashes that come right before a quote are doubled and the quote is escaped, so
-            // Windows argument parsing reads them back unchanged. For example, a\"b becomes
-            // a\\\"b.
-            var escaped = Regex.Replace(value, @"(\\*)""", "$1$1\\\"");
-            // Trailing backslashes are doubled so they do not escape the closing quote added
-            // below. For example, ab\ becomes ab\\ and is returned as "ab\\".
-            escaped = Regex.Replace(escaped, @"(\\+)$", "$1$1");
-            return "\"" + escaped + "\"";
-        }
-
-        /// <summary>
         /// Corrige el paper, aplica por Cliente y proveedor
         /// </summary>
         private void CorregirPaper(int yyyy, int mm)

@@ -39,11 +39,6 @@ namespace AuditaNET.Classes
 {
     public partial class CLS_MenuOptions : BaseMenuOptions
     {
-        #region LoadingSplash
-
-		private CTRL_LoadingSplash LoadingSplash;
-
-		#endregion
 
         /// <summary>
 		/// Se encarga de ejecutar el comando para poder encontrar los UUIDs de los documentos emitidos y recibidos
