@@ -116,7 +116,7 @@ namespace AuditaNET.Forms
         private BarButtonItem barButtonItemArticulo69B;
         private BarButtonItem barButtonItemConcentrado69;
         private BarButtonItem barButtonItemConcentrado69B;
-        private BarButtonItem barButtonItemConfigurarXMLXignus;
+        private BarButtonItem barButtonItemConfigurarXMLGalsatro;
         private BarButtonItem MetadataBarButtonItem;
         private BarButtonItem barButtonItem15;
         private BarButtonItem EmpresaVsSATBarButtonItem;
@@ -600,7 +600,7 @@ namespace AuditaNET.Forms
             ExcecuteOption("ANCI");
         }
 
-        private void barButtonItemConfigurarXMLXignus_ItemClick(object sender, ItemClickEventArgs e)
+        private void barButtonItemConfigurarXMLGalsatro_ItemClick(object sender, ItemClickEventArgs e)
         {
             ExcecuteOption("ANCL");
         }

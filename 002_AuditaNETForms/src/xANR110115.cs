@@ -13,7 +13,7 @@ namespace AuditaNET.Forms
     {
         DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit CheckExists;
         LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection TempGridCheckMarkSelection = null;
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
+        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
 
         public xANR110115()
         {

@@ -1268,7 +1268,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
         #region Variables Globales
         LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo CompanyInfo;
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
+        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
         #endregion
 
         #region Explicit Declarations

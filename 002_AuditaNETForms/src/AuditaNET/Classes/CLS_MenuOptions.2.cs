@@ -1035,7 +1035,7 @@ namespace AuditaNET.Classes
                     performAnalysisMetadataWS(m_ParameterList);
                     break;
                 case "CEEP":
-                    performForm(new xANC740010());
+                    performForm(new AuditaNET.Forms.Dalnolio.xANC740010());
                     break;
                 case "REEP":
                     performEstatusProyectos(m_ParameterList);

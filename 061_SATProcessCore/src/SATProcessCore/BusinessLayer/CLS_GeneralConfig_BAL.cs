@@ -12,9 +12,9 @@ namespace SATProcessCore.BusinessLayer
         private readonly CLS_GeneralConfig_DAL GeneralConfigDAL;
 
         /// <summary>
-        /// An empty connection string reads the system database.
+        /// An empty or absent connection string reads the system database.
         /// </summary>
-        public CLS_GeneralConfig_BAL(string ConnectionString)
+        public CLS_GeneralConfig_BAL(string ConnectionString = null)
         {
             GeneralConfigDAL = new CLS_GeneralConfig_DAL();
             if (!string.IsNullOrEmpty(ConnectionString))
