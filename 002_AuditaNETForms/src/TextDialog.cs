@@ -16,7 +16,7 @@ namespace AuditaNET.Forms
         /// Icons are read from the resources of xANC730010, not of this control, so the image
         /// stream key must exist in that type's resource file.
         /// </summary>
-        private readonly ComponentResourceManager Resources = new System.ComponentModel.ComponentResourceManager(typeof(AuditaNET.xANC730010));
+        private readonly ComponentResourceManager Resources = new System.ComponentModel.ComponentResourceManager(typeof(AuditaNET.Forms.Dalnolio.xANC730010));
         private LayoutControl RootLayoutControl = new LayoutControl();
         public TextDialog()
         {

@@ -23,7 +23,6 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA;
 using System.Threading;
 using System.Diagnostics;
-using LORVAVEX.MINETRA.SAT;
 using System.ServiceModel;
 using SATDownloaderCore;
 using DataTable = System.Data.DataTable;

@@ -8,7 +8,6 @@ using DevExpress.XtraGrid.Views.Grid.ViewInfo;
 using DevExpress.XtraPrinting;
 
 using LORVAVEX.MINETRA;
-using LORVAVEX.MINETRA.Core;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core;
 

@@ -24,7 +24,6 @@ using System.Text.RegularExpressions;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using DevExpress.XtraGrid.Columns;
 using LORVAVEX.EVRERA.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Common;
 using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraGrid.Views.Base;
 using CrystalDecisions.CrystalReports.Engine;

@@ -434,7 +434,7 @@ namespace AuditaNET.Forms
                 bEnableEvents = false;
                 try
                 {
-                    xANC290010 form = new xANC290010();
+                    Grupos.xANC290010 form = new Grupos.xANC290010();
                     form.CurrentSatellite = this.CurrentSatellite;
                     form.CurrentSettings = this.CurrentSettings;
                     form.ShowDialog();

@@ -214,7 +214,7 @@ namespace AuditaNET.Forms.Articulo69
 
                     GuardarBitacoraVerificacion(cuentaRFC, contador, LRFC, Status, "Verificacion");
                     // This method runs off the UI thread, so the label is updated through Invoke.
-                    labelControlDateVerification.Invoke((Action)(() =>
+                    labelControlDateVerification.Invoke((System.Action)(() =>
                     {
                         labelControlDateVerification.Text = DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt");
                     }));
@@ -394,7 +394,7 @@ namespace AuditaNET.Forms.Articulo69
                 }
                 // Lista_RFCs is filled inside VerificaRFC69B as a quoted list of found IDs.
                 GuardarBitacoraVerificacion(contadorRFC, contador, Lista_RFCs, MensajeVerificacion, "Verificacion");
-                labelControlDateVerification.Invoke((Action)(() =>
+                labelControlDateVerification.Invoke((System.Action)(() =>
                 {
                     labelControlDateVerification.Text = DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt");
                 }));

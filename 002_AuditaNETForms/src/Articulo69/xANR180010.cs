@@ -1,4 +1,3 @@
-using LORVAVEX.MINETRA.Framework;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.Satelites.AuditaNET;
 using static LORVAVEX.EVRERA.GLOBAL;

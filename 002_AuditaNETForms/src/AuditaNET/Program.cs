@@ -75,7 +75,7 @@ namespace AuditaNET
 
                 LORVAVEX.EVRERA.GLOBAL.SateliteProductName = Properties.Resources.ProgramName;
                 LORVAVEX.EVRERA.GLOBAL.SateliteProductVersion = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).FileVersion;
-                if (LORVAVEX.EVRERA.GLOBAL.CONFIG != null || String.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))
+                if (LORVAVEX.EVRERA.GLOBAL.CONFIG == null || String.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))
                 {
                     LORVAVEX.EVRERA.GLOBAL.CONFIG = new LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Lorvavex", Environment.CurrentDirectory);
                     LORVAVEX.EVRERA.GLOBAL.CONFIG.Read();

@@ -20,7 +20,6 @@ using LORVAVEX.EVRERA.DataAccess;
 // BackgroundTask
 using LORVAVEX.EVRERA.BackgroundTask;
 // Sat
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Entities;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes;
 
 using DevExpress.Utils.Menu;

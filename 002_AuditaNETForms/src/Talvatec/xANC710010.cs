@@ -418,7 +418,7 @@ namespace AuditaNET.Forms.Talvatec
                         throw new Exception(string.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", ProjectId));
                     }
 
-                    ProjectInfo = new CLS_ProjectInfo();
+                    ProjectInfo = new LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo();
                     ProjectInfo.EstuderDatabase = MinetraProjectInfo.EstuderDatabsase;
                     ProjectInfo.PasswordDatabase = MinetraProjectInfo.PasswordDatabase;
                     ProjectInfo.EbookDatabase = MinetraProjectInfo.EbookDatabase;

@@ -1065,7 +1065,7 @@ namespace AuditaNET.Classes
                     ANBQWS.ShowDialog();
                     break;
                 case "CXLS":
-                    performForm(new xANP100010());
+                    performForm(new AuditaNET.Forms.Utilerias.xANP100010());
                     break;
                 case "TEST2":
                     LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_ImportarCFDISATv2 LORVAVEX112 = new CLS_ImportarCFDISATv2("");

@@ -25,8 +25,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
 
 using LORVAVEX.MINETRA.CoreFoundation.Common.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects;
-using Complements = LORVAVEX.MINETRA.CoreFoundation.AuditaNET.EntityObjects.Complements;
-using gMaestra = LORVAVEX.MINETRA.CoreFoundation.AuditaNET.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using gcProveedor = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.GastosComprobados.CLS_gcProveedor_Info;
@@ -58,7 +56,6 @@ using AuditaNET.Forms;
 using Microsoft.Win32;
 using System.Net.Sockets;
 
-using ConsoftData = LORVAVEX.MINETRA.CoreFoundation.Data;
 
 using System.Diagnostics.Eventing.Reader;
 using LORVAVEX.EVRERA.Classes;

@@ -16,7 +16,6 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.eBook;
-using LORVAVEX.EVRERA.CORE.EntityObjects;
 using LORVAVEX.EVRERA.Forms;
 using static LORVAVEX.EVRERA.GLOBAL;
 using AuditaNET.Forms.Articulo69;

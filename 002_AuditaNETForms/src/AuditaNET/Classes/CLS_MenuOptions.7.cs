@@ -9,13 +9,11 @@ using System.Net.Mail;
 using System.Net.Mime;
 using System.Text;
 using System.Web;
-using System.Windows;
 using System.Windows.Forms;
 
 using DevExpress.XtraEditors;
 using DevExpress.XtraSplashScreen;
 using LORVAVEX.MINETRA;
-using LORVAVEX.MINETRA.Core;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
@@ -644,7 +642,7 @@ namespace AuditaNET.Classes
 		}
 
 		public void PerformVisorFacturasIngreso() {
-			using (AuditaNET.Forms.xANC710010 frmVIsorFacturasIngreso = new AuditaNET.Forms.xANC710010()) {
+			using (AuditaNET.Forms.Talvatec.xANC710010 frmVIsorFacturasIngreso = new AuditaNET.Forms.Talvatec.xANC710010()) {
 				frmVIsorFacturasIngreso.ShowDialog();
 			}
 		}

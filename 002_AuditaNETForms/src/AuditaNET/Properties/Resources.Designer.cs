@@ -908,5 +908,25 @@ namespace AuditaNET.Properties {
                 return ((System.Drawing.Bitmap)(obj));
             }
         }
+        
+        /// <summary>
+        ///   Looks up a localized resource of type System.Drawing.Bitmap.
+        /// </summary>
+        internal static System.Drawing.Bitmap Order {
+            get {
+                object obj = ResourceManager.GetObject("Order", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string: the file of the download service's settings (the companies the SAT
+        ///   monitor follows), as SATProcessCore names it.
+        /// </summary>
+        internal static string ConfigMonitorSatFileName {
+            get {
+                return ResourceManager.GetString("ConfigMonitorSatFileName", resourceCulture);
+            }
+        }
     }
 }
