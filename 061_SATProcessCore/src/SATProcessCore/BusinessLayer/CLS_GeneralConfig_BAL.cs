@@ -21,6 +21,23 @@ namespace SATProcessCore.BusinessLayer
                 GeneralConfigDAL.ConnectionString = ConnectionString;
         }
 
+        /// <summary>
+        /// Connection of the book; empty reads the system database.
+        /// </summary>
+        public string ConnectionString
+        {
+            get { return GeneralConfigDAL.ConnectionString; }
+            set { if (!string.IsNullOrEmpty(value)) GeneralConfigDAL.ConnectionString = value; }
+        }
+
+        /// <summary>
+        /// Stores the configuration: a new one (Id 0) is inserted, an existing one updated.
+        /// </summary>
+        public int Save(CLS_GeneralConfig_Info GeneralConfigInfo)
+        {
+            return GeneralConfigInfo.Id > 0 ? GeneralConfigDAL.Update(GeneralConfigInfo) : GeneralConfigDAL.Insert(GeneralConfigInfo);
+        }
+
         public CLS_GeneralConfig_Info GetGeneralConfigInfo()
         {
             return GeneralConfigDAL.GetGeneralConfigInfo(GeneralConfigDAL.ConnectionString);

@@ -201,6 +201,10 @@ namespace SATProcessCore.EntityObjects
         /// Has no entry in FieldNames below.
         /// </summary>
         public int TipoMigracion { get; set; }
+        /// <summary>
+        /// Whether fuel account statements are imported; like TipoMigracion, it has no entry in FieldNames below.
+        /// </summary>
+        public bool EstadoDeCuentaCombustible { get; set; }
         public bool EsDemo { get; set; }
 
         /// <summary>

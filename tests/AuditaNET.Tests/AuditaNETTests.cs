@@ -1,0 +1,177 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using AuditaNET.Classes;
+using BlackListsNET.Core.Tests;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace AuditaNET.Tests
+{
+    /// <summary>
+    /// The SQL Server stand-in with the project's databases and AuditaNET's configuration file (Lorvavex.config)
+    /// pointing at it, in the folder the program is started from. The licence checks stay in force: the tests
+    /// start behind them (the sign-in of the administrator, options that ask no licence).
+    /// </summary>
+    public sealed class ProgramDatabase : IDisposable
+    {
+        public SqlServerStandIn Server { get; } = new SqlServerStandIn();
+        public string Folder { get; } = Path.Combine(Path.GetTempPath(), "auditanet-" + Guid.NewGuid().ToString("N"));
+
+        public ProgramDatabase()
+        {
+            Directory.CreateDirectory(Folder);
+            var config = new LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Lorvavex", Folder);
+            config.Server = config.ServerPassword = config.ServerEstuder = "127.0.0.1," + Server.Port;
+            config.Username = config.UsernamePassword = config.UsernameEstuder = "sa";
+            config.Password = config.PasswordPassword = config.PasswordEstuder = "StandIn#1";
+            config.DbSystem = "System";
+            config.DbPass = "Pass";
+            config.DbEstuder = "Estuder";
+            config.ProjectCode = "1";
+            config.ProjectName = "Demo";
+            config.LoadXMLSchema();
+            config.Save();
+        }
+
+        public void Dispose()
+        {
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = null;
+            Server.Dispose();
+            try { Directory.Delete(Folder, true); } catch { }
+        }
+    }
+
+    /// <summary>Closes the modal windows a job opens and keeps the names of their classes.</summary>
+    internal sealed class DialogCloser : IDisposable
+    {
+        private readonly Timer ticker = new Timer { Interval = 200 };
+        public readonly List<string> Windows = new List<string>();
+
+        public DialogCloser()
+        {
+            ticker.Tick += (s, e) =>
+            {
+                foreach (Form dialog in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
+                {
+                    Windows.Add(dialog.GetType().FullName);
+                    dialog.DialogResult = DialogResult.Cancel;
+                    dialog.Close();
+                }
+            };
+            ticker.Start();
+        }
+
+        public void Dispose()
+        {
+            ticker.Stop();
+            ticker.Dispose();
+        }
+    }
+
+    public class AuditaNETTests : IClassFixture<ProgramDatabase>
+    {
+        private readonly ProgramDatabase db;
+
+        public AuditaNETTests(ProgramDatabase db)
+        {
+            this.db = db;
+        }
+
+        /// <summary>The automatic path as Program.Main takes it: the arguments after the program, [EXEC] left out.</summary>
+        private object Execute(string arguments)
+        {
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = null;
+            return new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().ExecuteOption(string.Empty, arguments, db.Folder);
+        }
+
+        private static string Description(object response)
+        {
+            return (string)response.GetType().GetProperty("Description").GetValue(response);
+        }
+
+        /// <summary>Signs the administrator in from the configuration the program reads, as its start does.</summary>
+        private void SignIn()
+        {
+            Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(new[] { "admin", "admin", "ANDA" }, db.Folder));
+        }
+
+        private static List<string> Run(Action job)
+        {
+            using (var closer = new DialogCloser())
+            {
+                job();
+                Application.DoEvents();
+                return closer.Windows;
+            }
+        }
+
+        [Fact]
+        public void ExecPath_AnswersTheMonitorsDownloadOfARequest()
+        {
+            object response = Execute("admin admin ANDA 5 [ProjectId=1]");
+            Assert.Equal(string.Empty, Description(response) ?? string.Empty);
+        }
+
+        [Fact]
+        public void ExecPath_RefusesAWrongPasswordAndAnUnknownOption()
+        {
+            Assert.Contains("no existe", Description(Execute("admin wrong ANDA 5")));
+            Assert.Contains("[NOEXISTE]", Description(Execute("admin admin NOEXISTE")));
+        }
+
+        [Fact]
+        public void OptionFromItsCommandLine_OpensItsWindow()
+        {
+            SignIn();
+            var option = new CLS_MenuOptions("CXLS");
+            List<string> opened = Run(option.PerformOption);
+            Assert.Contains("AuditaNET.Forms.Utilerias.xANP100010", opened);
+        }
+
+        [Fact]
+        public void UnknownOption_OpensNothing()
+        {
+            SignIn();
+            Assert.Empty(Run(new CLS_MenuOptions("NOEXISTE").PerformOption));
+        }
+
+        [Fact]
+        public void MainWindowHandlers_OpenTheirOptionsWindows()
+        {
+            SignIn();
+            using (var main = new AuditaNET.Forms.xANM100010())
+            {
+                MethodInfo handler = typeof(AuditaNET.Forms.xANM100010).GetMethod("ConfiguracionGeneralbarButtonItem_ItemClick", BindingFlags.NonPublic | BindingFlags.Instance);
+                List<string> opened = Run(() => handler.Invoke(main, new object[] { null, null }));
+                Assert.Contains("AuditaNET.Forms.xANC130010", opened);
+            }
+        }
+
+        [Fact]
+        public void LogCleaning_DeletesOnlyTheDaysOlderThanTheConfigurationKeeps()
+        {
+            SignIn();
+            string folder = SATProcessCore.BusinessLayer.CLS_Bitacora_BAL.BitacoraPath;
+            Directory.CreateDirectory(folder);
+            string old = Path.Combine(folder, DateTime.Today.AddDays(-40).ToString("yyyyMMdd") + ".log");
+            string recent = Path.Combine(folder, DateTime.Today.AddDays(-2).ToString("yyyyMMdd") + ".log");
+            File.WriteAllText(old, "x");
+            File.WriteAllText(recent, "x");
+            var configBAL = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL();
+            var config = configBAL.GetGeneralConfigInfo() ?? new SATProcessCore.EntityObjects.CLS_GeneralConfig_Info();
+            config.LimpiarBitacora = true;
+            config.DiasAntiguedad = 30;
+            configBAL.Save(config);
+
+            new CLS_MenuOptions("ANDF").PerformOption();
+
+            Assert.False(File.Exists(old));
+            Assert.True(File.Exists(recent));
+        }
+    }
+}
