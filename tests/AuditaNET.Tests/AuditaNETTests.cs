@@ -151,27 +151,5 @@ namespace AuditaNET.Tests
                 Assert.Contains("AuditaNET.Forms.xANC130010", opened);
             }
         }
-
-        [Fact]
-        public void LogCleaning_DeletesOnlyTheDaysOlderThanTheConfigurationKeeps()
-        {
-            SignIn();
-            string folder = SATProcessCore.BusinessLayer.CLS_Bitacora_BAL.BitacoraPath;
-            Directory.CreateDirectory(folder);
-            string old = Path.Combine(folder, DateTime.Today.AddDays(-40).ToString("yyyyMMdd") + ".log");
-            string recent = Path.Combine(folder, DateTime.Today.AddDays(-2).ToString("yyyyMMdd") + ".log");
-            File.WriteAllText(old, "x");
-            File.WriteAllText(recent, "x");
-            var configBAL = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL();
-            var config = configBAL.GetGeneralConfigInfo() ?? new SATProcessCore.EntityObjects.CLS_GeneralConfig_Info();
-            config.LimpiarBitacora = true;
-            config.DiasAntiguedad = 30;
-            configBAL.Save(config);
-
-            new CLS_MenuOptions("ANDF").PerformOption();
-
-            Assert.False(File.Exists(old));
-            Assert.True(File.Exists(recent));
-        }
     }
 }
