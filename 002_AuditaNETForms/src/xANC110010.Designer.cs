@@ -773,7 +773,7 @@ namespace AuditaNET.Forms
                         //mostrar el reporte
                         CLS_Report oReport = new CLS_Report();
                         oReport.connectionString = GLOBAL.CONFIG.SystemConnectionString;
-                        oReport.PerformReport(gReportInfo.Id, arlWhere, (int)BO_LibraryWinForms.PrinterPaperSizeEnum.Letter);
+                        oReport.PerformReport(gReportInfo.Id, arlWhere);
                         //eliminar Codigo QR
                         qrBAL.DeleteQRCode(99, gMaestraInfo.ID);
                         //limpiar la seleccion
