@@ -11,6 +11,10 @@ namespace DevExpress.XtraBars
         {
             UserDefine = userDefine; Item = item; UserCaption = caption;
         }
+        public LinkPersistInfo(BarLinkUserDefines userDefine, BarItem item, BarItemPaintStyle paintStyle)
+        {
+            UserDefine = userDefine; Item = item;
+        }
         public LinkPersistInfo(BarLinkUserDefines userDefine, BarItem item, string caption, bool beginGroup, bool mostRecentlyUsed,
             bool visible, int width, System.Drawing.Image glyph, BarItemPaintStyle paintStyle)
             : this(userDefine, item, caption)

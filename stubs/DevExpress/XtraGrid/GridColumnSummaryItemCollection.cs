@@ -12,6 +12,13 @@ namespace DevExpress.XtraGrid
             foreach (var i in items) Add(i);
         }
 
+        public GridColumnSummaryItem Add()
+        {
+            var item = new GridColumnSummaryItem();
+            Add(item);
+            return item;
+        }
+
         public GridColumnSummaryItem Add(DevExpress.Data.SummaryItemType summaryType, string fieldName, string displayFormat)
         {
             var item = new GridColumnSummaryItem(summaryType, fieldName, displayFormat);

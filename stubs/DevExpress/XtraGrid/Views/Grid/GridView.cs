@@ -181,6 +181,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void ExpandAllGroups() { }
         public void CollapseAllGroups() { }
 
+        /// <summary>A detail (master-detail) view is a clone shown under a master row; the stand-in shows none.</summary>
+        public bool IsDetailView { get { return false; } }
         public bool IsFindPanelVisible { get { return GridControl != null && GridControl.FindPanelVisible; } }
 
         public void ShowFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = true; }
