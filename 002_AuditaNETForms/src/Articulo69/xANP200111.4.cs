@@ -16,7 +16,7 @@ namespace AuditaNET.Forms.Articulo69
 				DigitalizadorForm.Origen =dr["Origen"].ToString();
 				// Articulo is 0 for Art69 and 1 otherwise, the same coding as the first argument
 				// to GetRelatedInvoicesCallBack.
-				if (CurrentArticle ==  Tipo_Articulo.Art69)
+				if (CurrentArticle ==  ArticleType.Articulo69)
 				{
 					DigitalizadorForm.Articulo = 0;
 				}
@@ -61,7 +61,7 @@ namespace AuditaNET.Forms.Articulo69
                         break;
 
 					case "CARGARCOMBOFILTROS":
-						if (CurrentArticle == Tipo_Articulo.Art69)
+						if (CurrentArticle == ArticleType.Articulo69)
 						{
 							// Filter items are added without clearing first, so this step must run
 							// only once per form, or duplicates appear.
@@ -280,7 +280,7 @@ namespace AuditaNET.Forms.Articulo69
 					dsVALIDATIONS.Tables.Add(dtRFCsInternos);
 					gridControl1.DataSource = dsVALIDATIONS.Tables["RFCInternos"];
 					if ((dtRFCsInternos != null && dtRFCsInternos.Rows.Count > 0 && VerRelacion == VerRelacionType.Yes)) {
-						dtFACTURAS = Articulo69BAL.GetRelatedInvoicesCallBack(CurrentArticle == Tipo_Articulo.Art69 ? 0 : 1, (int)this.Origin, false);
+						dtFACTURAS = Articulo69BAL.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Articulo69 ? 0 : 1, (int)this.Origin, false);
 						// ValidarDatatable prevents adding the Facturas table and relation twice,
 						// which would throw on duplicate names.
 						if ((!ValidarDatatable)) {
@@ -299,7 +299,7 @@ namespace AuditaNET.Forms.Articulo69
 				}
 
 				//Se muestra la carga de mustra
-				dtMuestra =CurrentArticle == Tipo_Articulo.Art69 ? Articulo69BAL.CreateDefaultResultTableStructureArticulo69() : Articulo69BBAL.CreateDefaultResultTableStructureArticulo69B();
+				dtMuestra =CurrentArticle == ArticleType.Articulo69 ? Articulo69BAL.CreateDefaultResultTableStructureArticulo69() : Articulo69BBAL.CreateDefaultResultTableStructureArticulo69B();
 				gridControl2.DataSource = dtMuestra;
 			} catch (System.Exception ex) {
 				System.Windows.Forms.MessageBox.Show("InitData: " + ex.Message);
@@ -518,7 +518,7 @@ namespace AuditaNET.Forms.Articulo69
 					if ((this.dtBOLETINADOS != null && this.dtBOLETINADOS.Rows.Count > 0)) {
 						// Invoices are reloaded only when there are matches. Otherwise dtFACTURAS
 						// keeps its current contents.
-						dtFACTURAS = Articulo69BBAL.GetRelatedInvoicesCallBack(CurrentArticle == Tipo_Articulo.Art69 ? 0 : 1, this.comboBoxEditOrigen.SelectedIndex,false);
+						dtFACTURAS = Articulo69BBAL.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Articulo69 ? 0 : 1, this.comboBoxEditOrigen.SelectedIndex,false);
 					}
 					// GetListaRFC receives the quoted list built in the loop, which is empty when
 					// nothing matched.
