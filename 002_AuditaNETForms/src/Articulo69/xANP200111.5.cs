@@ -5,29 +5,12 @@ using Microsoft.Win32.TaskScheduler;
 using LORVAVEX.MINETRA;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.Logic.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.Presentation.Helper;
-using LORVAVEX.MINETRA.Presentation.Helper.WinForms;
 using LORVAVEX.MINETRA.Satelites.AuditaNET;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.dalvatix.www;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.BusinessLayer.eBook;
-using LORVAVEX.EVRERA.BusinessLayer.Parameter;
-using LORVAVEX.EVRERA.BusinessLayer.Security;
-using LORVAVEX.EVRERA.CoreFoundation.BusinessLayer;
-using LORVAVEX.EVRERA.CoreFoundation.BusinessLayer.Security;
-using LORVAVEX.EVRERA.CoreFoundation.EntityObjects;
-using LORVAVEX.EVRERA.CoreFoundation.Presentation;
-using LORVAVEX.EVRERA.DataAccess.GlobalDataAccess;
-using LORVAVEX.EVRERA.DataAccess.ParameterDataAccess;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.Presentation;
-using LORVAVEX.EVRERA.Presentation.Forms.GlobalForms;
-using LORVAVEX.EVRERA.Presentation.Forms.Security;
-using LORVAVEX.EVRERA.Presentation.Helper;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -231,7 +214,7 @@ namespace AuditaNET.Forms.Articulo69
 
                     GuardarBitacoraVerificacion(cuentaRFC, contador, LRFC, Status, "Verificacion");
                     // This method runs off the UI thread, so the label is updated through Invoke.
-                    labelControlDateVerification.Invoke((Action)(() =>
+                    labelControlDateVerification.Invoke((System.Action)(() =>
                     {
                         labelControlDateVerification.Text = DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt");
                     }));
@@ -411,7 +394,7 @@ namespace AuditaNET.Forms.Articulo69
                 }
                 // Lista_RFCs is filled inside VerificaRFC69B as a quoted list of found IDs.
                 GuardarBitacoraVerificacion(contadorRFC, contador, Lista_RFCs, MensajeVerificacion, "Verificacion");
-                labelControlDateVerification.Invoke((Action)(() =>
+                labelControlDateVerification.Invoke((System.Action)(() =>
                 {
                     labelControlDateVerification.Text = DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt");
                 }));

@@ -1,6 +1,4 @@
-using AuditaNET.Classes.Reports;
 using AuditaNET.Forms;
-using AuditaNET.Forms.Reports;
 using AuditaNET.Properties;
 using DevExpress.Printing;
 using System;
@@ -18,10 +16,8 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.eBook;
-using LORVAVEX.EVRERA.CORE.EntityObjects;
 using LORVAVEX.EVRERA.Forms;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.Globalization;
+using static LORVAVEX.EVRERA.GLOBAL;
 using AuditaNET.Forms.Articulo69;
 using AuditaNET.Forms.SATWSProcess;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
@@ -30,7 +26,6 @@ using CrystalDecisions.CrystalReports.Engine;
 using LORVAVEX.MINETRA.CoreFoundation.eBook;
 using LORVAVEX.EVRERA.Classes;
 using AuditaNET.Forms.Clasificaciones;
-using AuditaNET.Classes.SharedUtils;
 
 namespace AuditaNET.Classes
 {
@@ -485,27 +480,6 @@ namespace AuditaNET.Classes
             p.StartInfo.WorkingDirectory = System.Environment.CurrentDirectory;
             p.Start();
             p.WaitForExit();
-        }
-
-        /// <summary>
-        /// Encierra un argumento entre comillas para la linea de comandos.
-        /// </summary>
-        private static string QuoteArgument(string value)
-        {
-            // A null or empty value still produces a quoted empty argument, so the positions of
-            // the later arguments do not shift.
-            if (string.IsNullOrEmpty(value))
-            {
-                return "\"\"";
-            }
-            // Backslashes that come right before a quote are doubled and the quote is escaped, so
-            // Windows argument parsing reads them back unchanged. For example, a\"b becomes
-            // a\\\"b.
-            var escaped = Regex.Replace(value, @"(\\*)""", "$1$1\\\"");
-            // Trailing backslashes are doubled so they do not escape the closing quote added
-            // below. For example, ab\ becomes ab\\ and is returned as "ab\\".
-            escaped = Regex.Replace(escaped, @"(\\+)$", "$1$1");
-            return "\"" + escaped + "\"";
         }
 
         /// <summary>
