@@ -61,7 +61,7 @@ Public Class CLS_ReportQuestionInfo
     End Class
 
     Public NotInheritable Class eCompareType
-        Public Const eEqual As String = "="
+        Public Const eEqual As String = "Igual a"
     End Class
 
     Public Enum eEnvironmentVar
