@@ -14,9 +14,12 @@ Imports LORVAVEX.EVRERA.EntityObjects
 Namespace Business
 
 	Public Class CLS_CFDITipoComprobanteBAL
-	    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+	    ' The site's constant, which the first commit lacks, named for what it holds.
 	    Private Const C_SITE_REPORT As String = "C_SITE_REPORT"
-	    Private Const GetCatalogoTipoComprobanteXlsx As String = "GetCatalogoTipoComprobanteXlsx"
+	    ' The catalogue's built-in workbook, which the first commit lacks: a blank placeholder.
+	    Private Shared Function GetCatalogoTipoComprobanteXlsx() As Byte()
+	        Return {}
+	    End Function
 
 
 		Public Const m_Version As String = "4.4.5.9"

@@ -227,7 +227,7 @@ Namespace Business
     End Function
 
     Public Sub FillgMaestraObjectWithRecibo(ByRef gMaestraInfo As Entity.CLS_gMaestraInfo, ByVal FileName As String)
-        Dim Nomina As NominaEntity = Me.GetNominaEntity(FileName)
+        Dim Nomina As NominaEntity = Me.ObtenerNominaDeXml(FileName)
         Dim Comprobante As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FileName)
 
         ' The payroll type is taken from the first concept's description only. A receipt with no
@@ -240,7 +240,7 @@ Namespace Business
     End Sub
 
     Public Sub FillgMaestraObjectWithRecibo3_3(ByRef gMaestraInfo As Entity.CLS_gMaestraInfo, ByVal FileName As String)
-        Dim Nomina As NominaEntity = Me.GetNominaEntity(FileName)
+        Dim Nomina As NominaEntity = Me.ObtenerNominaDeXml(FileName)
         Dim Comprobante As EntityObjects.cfdv3_3.Comprobante = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FileName)
 
         gMaestraInfo.TipoNomina = Comprobante.Conceptos(0).Descripcion
@@ -257,7 +257,7 @@ Namespace Business
                                             ByVal Comprobante As EntityObjects.cfdv3_2.Comprobante, _
                                             ByVal DsComprobante As DataSet, _
                                             ByVal UUID As String)
-        Dim Nomina As NominaEntity = Me.GetNominaEntity(DsComprobante)
+        Dim Nomina As NominaEntity = Me.CreateNominaEntity(DsComprobante)
 
         gMaestraInfo.TipoNomina = Comprobante.Conceptos(0).descripcion
         gMaestraInfo.ClaveNomina = CreateClavenomina(Comprobante.Receptor.rfc, Nomina.NumEmpleado, Nomina.FechaInicialPago, Nomina.FechaFinalPago, Comprobante.Conceptos(0).descripcion, UUID)
@@ -267,7 +267,7 @@ Namespace Business
 
     Public Sub FillgMaestraObjectWithRecibo12(ByRef gMaestraInfo As Entity.CLS_gMaestraInfo, ByVal FileName As String)
         Dim Comprobante As EntityObjects.cfdv3_2.Comprobante = EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FileName)
-        Dim Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.GetNominaEntity(FileName, Comprobante)
+        Dim Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.GetNomina12Entity(FileName, Comprobante)
 
         gMaestraInfo.TipoNomina = Comprobante.Conceptos(0).descripcion
         gMaestraInfo.ClaveNomina = CreateClavenomina12(Comprobante.Receptor.rfc, Nomina.Receptor.NumEmpleado, Nomina.FechaInicialPago, Nomina.FechaFinalPago, Comprobante.Conceptos(0).descripcion, gMaestraInfo.uuid)
@@ -285,7 +285,7 @@ Namespace Business
         ' resolved by late binding at run time. A member mismatch surfaces only when the line
         ' runs.
         Dim Comprobante As Object = EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FileName)
-        Dim Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.GetNominaEntity(FileName, Comprobante)
+        Dim Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.GetNomina12ObjectV3_3(FileName, Comprobante)
 
         gMaestraInfo.TipoNomina = Comprobante.Conceptos(0).Descripcion
         gMaestraInfo.ClaveNomina = CreateClavenomina12(Comprobante.Receptor.Rfc, Nomina.Receptor.NumEmpleado, Nomina.FechaInicialPago, Nomina.FechaFinalPago, Comprobante.Conceptos(0).Descripcion, gMaestraInfo.uuid)
@@ -314,7 +314,7 @@ Namespace Business
     Public Sub FillgMaestraObjectWithRecibo12(ByRef gMaestraInfo As Entity.CLS_gMaestraInfo, _
                                             ByVal Comprobante As EntityObjects.cfdv3_2.Comprobante, _
                                             ByVal DsComprobante As DataSet)
-        Dim Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.GetNominaEntity(DsComprobante, Comprobante)
+        Dim Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.CreateNomina12Object3_3(DsComprobante, Comprobante)
 
         gMaestraInfo.TipoNomina = Comprobante.Conceptos(0).descripcion
         gMaestraInfo.ClaveNomina = CreateClavenomina12(Comprobante.Receptor.rfc, Nomina.Receptor.NumEmpleado, Nomina.FechaInicialPago, Nomina.FechaFinalPago, Comprobante.Conceptos(0).descripcion, gMaestraInfo.uuid)

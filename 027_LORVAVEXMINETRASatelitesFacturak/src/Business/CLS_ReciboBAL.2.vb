@@ -46,7 +46,7 @@ Namespace Business
                             'Poner datos globales del reporte...
                             oNuevoRenglon = .HeaderTable.NewRow
                             'Se procede a llenar la información básica
-                            oNuevoRenglon = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                            oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
                             'Se Llena la parte personalizable de cada asiento del libro
                             oNuevoRenglon.Item(FieldName.SubRFCLabora) = oNominaSubEntity.RfcLabora
                             oNuevoRenglon.Item(FieldName.SubPorcentajeTiempo) = oNominaSubEntity.PorcentajeTiempo
@@ -68,7 +68,7 @@ Namespace Business
                             'Poner datos globales del reporte...
                             oNuevoRenglon = .HeaderTable.NewRow
                             'Se procede a llenar la información básica
-                            oNuevoRenglon = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                            oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
                             'Se Llena la parte personalizable de cada asiento del libro
                             oNuevoRenglon.Item(FieldName.TipoMovimiento) = "D"
                             oNuevoRenglon.Item(FieldName.TipoPercepcion_Deduccion) = oDeduccionCFD.TipoDeduccion
@@ -91,7 +91,7 @@ Namespace Business
 
                             'Se procede a llenar la información básica
                             oNuevoRenglon = .HeaderTable.NewRow
-                            oNuevoRenglon = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                            oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
 
                             'Se Llena la parte personalizable de cada asiento del libro
                             oNuevoRenglon.Item(FieldName.TipoMovimiento) = "P"
@@ -124,7 +124,7 @@ Namespace Business
                                 For Each oHorasExtraEnty In oPercepcionCFD.HorasExtra
                                     oNuevoRenglon2 = .HeaderTable.NewRow
                                     'Se procede a llenar la información básica
-                                    oNuevoRenglon2 = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                                    oNuevoRenglon2 = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
 
                                     'Se Llena la parte personalizable de cada asiento del libro
                                     oNuevoRenglon2.Item(FieldName.TipoPercepcion_Deduccion) = oPercepcionCFD.TipoPercepcion
@@ -153,7 +153,7 @@ Namespace Business
                             ' example, 3 perceptions give 3 identical JPR rows.
                             If oNomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
                                 oNuevoRenglon = .HeaderTable.NewRow
-                                oNuevoRenglon = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                                oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
                                 'JubilacionPensionRetiro
                                 oNuevoRenglon.Item(FieldName.TipoMovimiento) = "JPR"
                                 ' A zero amount is stored as DBNull so the column reads as absent
@@ -172,7 +172,7 @@ Namespace Business
                             ' perception, not once per receipt.
                             If oNomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
                                 oNuevoRenglon = .HeaderTable.NewRow
-                                oNuevoRenglon = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                                oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
                                 'SeparacionIndemnizacion
                                 oNuevoRenglon.Item(FieldName.TipoMovimiento) = "SI"
 
@@ -200,7 +200,7 @@ Namespace Business
                             oNuevoRenglon = .HeaderTable.NewRow
 
                             'Se procede a llenar la información básica
-                            oNuevoRenglon = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                            oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
 
                             'Se Llena la parte personalizable de cada asiento del libro
                             oNuevoRenglon.Item(FieldName.TipoMovimiento) = "OP"
@@ -239,7 +239,7 @@ Namespace Business
                             oNuevoRenglon = .HeaderTable.NewRow
 
                             'Se procede a llenar la información básica
-                            oNuevoRenglon = FillComprobanteHeader(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
+                            oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
 
                             'Se Llena la parte personalizable de cada asiento del libro
                             oNuevoRenglon.Item(FieldName.TipoMovimiento) = "Inca."

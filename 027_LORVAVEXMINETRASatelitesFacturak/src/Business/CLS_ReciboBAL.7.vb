@@ -211,7 +211,7 @@ Namespace Business
                     Dim bookDataSet As New DataSet
                     bookDataSet.ReadXml(fileName)
 
-                    nomina = a(bookDataSet, comprobante)
+                    nomina = CreateNomina12Object3_3(bookDataSet, comprobante)
 
                     Return nomina
                 Else
@@ -248,7 +248,7 @@ Namespace Business
                             ' The helper fills the columns shared by the whole receipt
                             ' (comprobante, payroll header, UUID). The assignments below run after
                             ' it, so they replace whatever it put in those columns.
-                            deduccionRow = a(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
+                            deduccionRow = SetRowFromEntity(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
 
                             ' Deductions, perceptions, overtime and disability rows all go into
                             ' the same HeaderTable. TipoMovimiento is the only column that tells
@@ -275,7 +275,7 @@ Namespace Business
                     If nomina.PercepcionesEntity.PersepcionEntity.Count > 0 Then
                         For Each percepcion As CFDLib.Entities.PercepcionEntity In nomina.PercepcionesEntity.PersepcionEntity
                             percepcionRow = bookDataset.HeaderTable.NewRow
-                            percepcionRow = a(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
+                            percepcionRow = SetRowFromEntity(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
 
                             ' Perception rows fill the same columns as deduction rows. Only
                             ' TipoMovimiento tells them apart.
@@ -298,7 +298,7 @@ Namespace Business
 
                         For Each horaExtra As CFDLib.Entities.HoraExtraEntity In nomina.HorasExtraEntity
                             Dim horaExtraRow As System.Data.DataRow = bookDataset.HeaderTable.NewRow
-                            horaExtraRow = a(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
+                            horaExtraRow = SetRowFromEntity(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
                             ' Overtime rows use their own columns and leave the perception and
                             ' deduction columns to whatever the helper set.
                             horaExtraRow(FieldName.TipoMovimiento) = p.a(917075274)
@@ -323,7 +323,7 @@ Namespace Business
 
                             Dim occupancy As DataRow = bookDataset.HeaderTable.NewRow
 
-                            occupancy = a(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
+                            occupancy = SetRowFromEntity(Comprobante, nomina, bookDataset.HeaderTable.NewRow, UUID)
                             ' Disability rows likewise fill only the disability columns besides
                             ' the shared ones.
                             occupancy(FieldName.TipoMovimiento) = p.a(917075266)

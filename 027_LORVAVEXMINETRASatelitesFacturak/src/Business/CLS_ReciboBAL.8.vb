@@ -22,7 +22,7 @@ Partial Public Class CLS_ReciboBAL
             Dim ds As New CLS_BookDataset(Me.BookName, "001", Nothing, ConnectionString)
 
 
-            Dim NominaEntity As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.GetNominaEntity(FileName, Comprobante)
+            Dim NominaEntity As CFDLib.Entities.Complementos.Nomina12.NominaEntity = Me.GetNomina12ObjectV3_3(FileName, Comprobante)
             Dim rowHeader As DataRow
             If Not NominaEntity.Receptor.SubContrataciones Is Nothing Then
 
@@ -31,7 +31,7 @@ Partial Public Class CLS_ReciboBAL
                     ' LoadHeaderInfo fills the receipt-level fields on a fresh row, so every row,
                     ' whatever its movement type, carries the same invoice, payroll and UUID data
                     ' before its own fields are set.
-                    rowHeader = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                    rowHeader = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
                     rowHeader(FieldName.SubRFCLabora) = SubContratacion.RfcLabora
                     rowHeader(FieldName.SubPorcentajeTiempo) = SubContratacion.PorcentajeTiempo
 
@@ -49,7 +49,7 @@ Partial Public Class CLS_ReciboBAL
                 If NominaEntity.Deducciones.Deducciones.Count > 0 Then
                     For Each Deduccion As DeduccionEntity In NominaEntity.Deducciones.Deducciones
                         row = ds.HeaderTable.NewRow
-                        row = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                        row = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
 
 
                         row(FieldName.TipoMovimiento) = "Deduccion"
@@ -69,7 +69,7 @@ Partial Public Class CLS_ReciboBAL
                 If NominaEntity.Percepciones.Percepciones.Count > 0 Then
                     For Each Percepcion As PercepcionEntity In NominaEntity.Percepciones.Percepciones
                         row = ds.HeaderTable.NewRow
-                        row = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                        row = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
                         row(FieldName.TipoMovimiento) = "Percepcion"
                         row(FieldName.TipoPercepcion_Deduccion) = Percepcion.TipoPercepcion
                         row(FieldName.Clave) = Percepcion.Clave
@@ -92,7 +92,7 @@ Partial Public Class CLS_ReciboBAL
                             For Each HorasExtra As HorasExtraEntity In Percepcion.HorasExtra
 
                                 row = ds.HeaderTable.NewRow
-                                row = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                                row = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
                                 ' An overtime row repeats the parent percepción's type, key,
                                 ' concept and amounts. TipoMovimiento "Horas Extra" is what tells
                                 ' it apart from the percepción row added just above, so queries
@@ -114,7 +114,7 @@ Partial Public Class CLS_ReciboBAL
 
                         If Not NominaEntity.Percepciones.JubilacionPensionRetiro Is Nothing Then
                             Dim row2 = ds.HeaderTable.NewRow
-                            row2 = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                            row2 = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
                             row2(FieldName.TipoMovimiento) = "Jubilacion/Pension/Retiro"
                             ' A zero amount is stored as DBNull rather than 0, so the column stays
                             ' empty when the value is absent or zero. For example,
@@ -132,7 +132,7 @@ Partial Public Class CLS_ReciboBAL
 
                         If Not NominaEntity.Percepciones.SeparacionIndemnizacion Is Nothing Then
                             Dim row3 = ds.HeaderTable.NewRow
-                            row3 = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                            row3 = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
                             row3(FieldName.TipoMovimiento) = "Separacion/Indemnizacion"
                             row3(FieldName.SeparacionTotalPagado) = IIf(NominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, NominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado)
                             row3(FieldName.SeparacionNumAniosServicio) = IIf(NominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, NominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
@@ -151,7 +151,7 @@ Partial Public Class CLS_ReciboBAL
                 If NominaEntity.OtrosPagos.Count > 0 Then
                     For Each OtroPago As OtroPagoEntity In NominaEntity.OtrosPagos
                         row = ds.HeaderTable.NewRow
-                        row = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                        row = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
                         row(FieldName.TipoMovimiento) = "Otro Pago"
                         row(FieldName.TipoOtroPago) = OtroPago.TipoOtroPago
                         row(FieldName.OtroPagoClave) = OtroPago.Clave
@@ -181,7 +181,7 @@ Partial Public Class CLS_ReciboBAL
                 If NominaEntity.Incapacidades.Count > 0 Then
                     For Each Incapasidad As IncapacidadEntity In NominaEntity.Incapacidades
                         Dim row3 = ds.HeaderTable.NewRow
-                        row3 = Me.LoadHeaderInfo(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
+                        row3 = Me.ChargeReciboRegColumns(Comprobante, NominaEntity, ds.HeaderTable.NewRow, UUID)
                         row3(FieldName.TipoMovimiento) = "Incapacidad"
                         row3(FieldName.DiasIncapacidad) = Incapasidad.DiasIncapacidad
                         row3(FieldName.TipoIncapacidad) = Incapasidad.TipoIncapacidad

@@ -27,7 +27,7 @@ Partial Public Class CLS_ReciboBAL
                     filaBook = BookDataset.HeaderTable.NewRow
                     ' Each row starts with the common receipt and payroll fields, then gets the
                     ' fields for its own movement type.
-                    filaBook = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                    filaBook = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                     filaBook(FieldName.SubRFCLabora) = Subcontratacion.RfcLabora
                     filaBook(FieldName.SubPorcentajeTiempo) = Subcontratacion.PorcentajeTiempo
 
@@ -38,7 +38,7 @@ Partial Public Class CLS_ReciboBAL
             If Nomina.Deducciones IsNot Nothing AndAlso Nomina.Deducciones.Deducciones.Count > 0 Then
                 For Each deduccion As DeduccionEntity In Nomina.Deducciones.Deducciones
                     filaDeducciones = BookDataset.HeaderTable.NewRow
-                    filaDeducciones = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                    filaDeducciones = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                     filaDeducciones(FieldName.TipoMovimiento) = "DEDUCCION" 'Deduccion de Nomina
                     filaDeducciones(FieldName.TipoPercepcion_Deduccion) = deduccion.TipoDeduccion
                     filaDeducciones(FieldName.Clave) = deduccion.Clave
@@ -53,7 +53,7 @@ Partial Public Class CLS_ReciboBAL
             If Nomina.Percepciones IsNot Nothing AndAlso Nomina.Percepciones.Percepciones.Count > 0 Then
                 For Each perc As PercepcionEntity In Nomina.Percepciones.Percepciones
                     filaPercepciones = BookDataset.HeaderTable.NewRow
-                    filaPercepciones = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                    filaPercepciones = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                     filaPercepciones(FieldName.TipoMovimiento) = "PERCEPCION" 'Percepcion de Nomina
                     filaPercepciones(FieldName.TipoPercepcion_Deduccion) = perc.TipoPercepcion
                     filaPercepciones(FieldName.Clave) = perc.Clave
@@ -75,7 +75,7 @@ Partial Public Class CLS_ReciboBAL
 
                         For Each horaE As HorasExtraEntity In perc.HorasExtra
                             filaP1 = BookDataset.HeaderTable.NewRow
-                            filaP1 = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                            filaP1 = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                             ' The overtime row repeats the parent earning's type, key and amounts
                             ' so it can be read alone. These amounts are also on the PERCEPCION
                             ' row just added.
@@ -98,7 +98,7 @@ Partial Public Class CLS_ReciboBAL
                     If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
 
                         filaP2 = BookDataset.HeaderTable.NewRow
-                        filaP2 = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                        filaP2 = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                         filaP2(FieldName.TipoMovimiento) = "JUBILACION" 'Percepcion de Nomina
                         ' Zero is taken as "not reported" and stored as DBNull, e.g.
                         ' TotalUnaExhibicion 0 becomes DBNull and 1500.50 stays 1500.50. IIf
@@ -115,7 +115,7 @@ Partial Public Class CLS_ReciboBAL
 
                     If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
                         filaP3 = BookDataset.HeaderTable.NewRow
-                        filaP3 = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                        filaP3 = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                         filaP3(FieldName.TipoMovimiento) = "SEPARACION" 'Percepcion de Nomina
                         ' As with retirement, a zero amount or zero years of service is stored as
                         ' DBNull, not 0.
@@ -136,7 +136,7 @@ Partial Public Class CLS_ReciboBAL
             If Nomina.OtrosPagos IsNot Nothing AndAlso Nomina.OtrosPagos.Count > 0 Then
                 For Each otroPago As OtroPagoEntity In Nomina.OtrosPagos
                     filaOtrosPagos = BookDataset.HeaderTable.NewRow
-                    filaOtrosPagos = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                    filaOtrosPagos = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                     filaOtrosPagos(FieldName.TipoMovimiento) = "OTROPAGO" 'Otro Pago de Nomina
                     filaOtrosPagos(FieldName.TipoOtroPago) = otroPago.TipoOtroPago
                     filaOtrosPagos(FieldName.OtroPagoClave) = otroPago.Clave
@@ -160,7 +160,7 @@ Partial Public Class CLS_ReciboBAL
             If Nomina.Incapacidades IsNot Nothing AndAlso Nomina.Incapacidades.Count > 0 Then
                 For Each Incapacidades As IncapacidadEntity In Nomina.Incapacidades
                     filaIncapacidades = BookDataset.HeaderTable.NewRow
-                    filaIncapacidades = GetBookRowFromCFDI(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
+                    filaIncapacidades = ChargeReciboRegColumns(Comprobante, Nomina, BookDataset.HeaderTable.NewRow, UUID)
                     filaIncapacidades(FieldName.TipoMovimiento) = "INCAPACIDAD" 'Incapacidades de Nomina
                     filaIncapacidades(FieldName.DiasIncapacidad) = Incapacidades.DiasIncapacidad
                     filaIncapacidades(FieldName.TipoIncapacidad) = Incapacidades.TipoIncapacidad

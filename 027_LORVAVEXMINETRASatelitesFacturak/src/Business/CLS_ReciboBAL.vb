@@ -84,7 +84,7 @@ Namespace Business
         ''' Gives callers the parsed payroll entity for a file without building any dataset.
         ''' </summary>
         Public Function GetNominaObject(ByVal FileName As String) As CFDLib.Entities.NominaEntity
-            Return CreateNominaObject(FileName)
+            Return ObtenerNominaDeXml(FileName)
         End Function
 
 #Region "Creacion de los libros electronicos"
@@ -97,7 +97,7 @@ Namespace Business
                 Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, c)
                 Dim rowHeader As DataRow, rowDetalle2 As DataRow
                 'Creamos el objeto de nomina con el xml actual, a fin de leer sus fields
-                Dim CurrentNominaObj As CFDLib.Entities.NominaEntity = CreateNominaObject(FileName)
+                Dim CurrentNominaObj As CFDLib.Entities.NominaEntity = ObtenerNominaDeXml(FileName)
                 'Ahora si llenamos el libro electronico
                 'DEDUCCIONES
                 If CurrentNominaObj.DeduccionesEntity IsNot Nothing Then
@@ -111,7 +111,7 @@ Namespace Business
                             ' therefore repeats the header. For example, a receipt with 3
                             ' deductions and 2 earnings gives 5 rows, each with the same header
                             ' values.
-                            rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowHeader = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             ' TipoMovimiento is the only column that tells the four row kinds
                             ' apart. Deductions and earnings share the TipoPercepcion_Deduccion,
                             ' Concepto, Clave and amount columns.
@@ -134,7 +134,7 @@ Namespace Business
                     If CurrentNominaObj.PercepcionesEntity.PersepcionEntity.Count > 0 Then
                         For Each i As CFDLib.Entities.PercepcionEntity In CurrentNominaObj.PercepcionesEntity.PersepcionEntity
                             rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                            rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowHeader = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             rowHeader(FieldName.TipoMovimiento) = [Resource]._917075309
                             rowHeader(FieldName.TipoPercepcion_Deduccion) = i.TipoPercepcion
                             rowHeader(FieldName.Concepto) = i.Concepto
@@ -151,7 +151,7 @@ Namespace Business
                     If CurrentNominaObj.HorasExtraEntity.Count > 0 Then
                         For Each i As CFDLib.Entities.HoraExtraEntity In CurrentNominaObj.HorasExtraEntity
                             rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                            rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowHeader = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             ' Overtime rows fill only the overtime columns. The deduction and
                             ' earning columns keep whatever CreateHeaderRow left in them.
                             rowHeader(FieldName.TipoMovimiento) = [Resource]._917075274
@@ -169,7 +169,7 @@ Namespace Business
                     If CurrentNominaObj.IncapacidadEntity.Count > 0 Then
                         For Each i As CFDLib.Entities.IncapacidadEntity In CurrentNominaObj.IncapacidadEntity
                             rowDetalle2 = NominaBookDataSet.HeaderTable.NewRow
-                            rowDetalle2 = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowDetalle2 = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             ' Disability rows go into HeaderTable like every other kind; there is
                             ' no separate detail table.
                             rowDetalle2(FieldName.TipoMovimiento) = [Resource]._917075266
@@ -219,7 +219,7 @@ Namespace Business
                         If CurrentNominaObj.DeduccionesEntity.DeduccionEntity.Count > 0 Then
                             For Each i As CFDLib.Entities.DeduccionEntity In CurrentNominaObj.DeduccionesEntity.DeduccionEntity
                                 rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                                rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                                rowHeader = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                                 rowHeader(FieldName.TipoMovimiento) = [Resource]._917075314
                                 rowHeader(FieldName.TipoPercepcion_Deduccion) = i.TipoDeduccion
                                 rowHeader(FieldName.Concepto) = i.Concepto
@@ -236,7 +236,7 @@ Namespace Business
                         If CurrentNominaObj.PercepcionesEntity.PersepcionEntity.Count > 0 Then
                             For Each i As CFDLib.Entities.PercepcionEntity In CurrentNominaObj.PercepcionesEntity.PersepcionEntity
                                 rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                                rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                                rowHeader = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                                 rowHeader(FieldName.TipoMovimiento) = [Resource]._917075309
                                 rowHeader(FieldName.TipoPercepcion_Deduccion) = i.TipoPercepcion
                                 rowHeader(FieldName.Concepto) = i.Concepto
@@ -253,7 +253,7 @@ Namespace Business
                         If CurrentNominaObj.HorasExtraEntity.Count > 0 Then
                             For Each i As CFDLib.Entities.HoraExtraEntity In CurrentNominaObj.HorasExtraEntity
                                 rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                                rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                                rowHeader = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                                 rowHeader(FieldName.TipoMovimiento) = [Resource]._917075274
                                 rowHeader(FieldName.DiasHorasExtra) = i.Dias
                                 rowHeader(FieldName.HorasExtra) = i.HorasExtra
@@ -269,7 +269,7 @@ Namespace Business
                         If CurrentNominaObj.IncapacidadEntity.Count > 0 Then
                             For Each i As CFDLib.Entities.IncapacidadEntity In CurrentNominaObj.IncapacidadEntity
                                 rowDetalle2 = NominaBookDataSet.HeaderTable.NewRow
-                                rowDetalle2 = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                                rowDetalle2 = SetRowFromEntity(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                                 rowDetalle2(FieldName.TipoMovimiento) = [Resource]._917075266
                                 rowDetalle2(FieldName.DescuentoIncapacidad) = i.Descuento
                                 rowDetalle2(FieldName.DiasIncapacidad) = i.DiasIncapacidad
@@ -308,14 +308,14 @@ Namespace Business
                 Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, c)
                 Dim rowHeader As DataRow, rowDetalle2 As DataRow
                 'Creamos el objeto de nomina con el xml actual, a fin de leer sus fields
-                Dim CurrentNominaObj As CFDLib.Entities.NominaEntity = CreateNominaObject(FileName)
+                Dim CurrentNominaObj As CFDLib.Entities.NominaEntity = ObtenerNominaDeXml(FileName)
                 'Ahora si llenamos el libro electronico
                 'DEDUCCIONES
                 If CurrentNominaObj.DeduccionesEntity IsNot Nothing Then
                     If CurrentNominaObj.DeduccionesEntity.DeduccionEntity.Count > 0 Then
                         For Each i As CFDLib.Entities.DeduccionEntity In CurrentNominaObj.DeduccionesEntity.DeduccionEntity
                             rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                            rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowHeader = Write_RowS(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             rowHeader(FieldName.TipoMovimiento) = [Resource]._917075314
                             rowHeader(FieldName.TipoPercepcion_Deduccion) = i.TipoDeduccion
                             rowHeader(FieldName.Concepto) = i.Concepto
@@ -332,7 +332,7 @@ Namespace Business
                     If CurrentNominaObj.PercepcionesEntity.PersepcionEntity.Count > 0 Then
                         For Each i As CFDLib.Entities.PercepcionEntity In CurrentNominaObj.PercepcionesEntity.PersepcionEntity
                             rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                            rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowHeader = Write_RowS(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             rowHeader(FieldName.TipoMovimiento) = [Resource]._917075309
                             rowHeader(FieldName.TipoPercepcion_Deduccion) = i.TipoPercepcion
                             rowHeader(FieldName.Concepto) = i.Concepto
@@ -349,7 +349,7 @@ Namespace Business
                     If CurrentNominaObj.HorasExtraEntity.Count > 0 Then
                         For Each i As CFDLib.Entities.HoraExtraEntity In CurrentNominaObj.HorasExtraEntity
                             rowHeader = NominaBookDataSet.HeaderTable.NewRow
-                            rowHeader = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowHeader = Write_RowS(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             rowHeader(FieldName.TipoMovimiento) = [Resource]._917075274
                             rowHeader(FieldName.DiasHorasExtra) = i.Dias
                             rowHeader(FieldName.HorasExtra) = i.HorasExtra
@@ -365,7 +365,7 @@ Namespace Business
                     If CurrentNominaObj.IncapacidadEntity.Count > 0 Then
                         For Each i As CFDLib.Entities.IncapacidadEntity In CurrentNominaObj.IncapacidadEntity
                             rowDetalle2 = NominaBookDataSet.HeaderTable.NewRow
-                            rowDetalle2 = CreateHeaderRow(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
+                            rowDetalle2 = Write_RowS(Comprobante, CurrentNominaObj, NominaBookDataSet.HeaderTable.NewRow, UUID)
                             rowDetalle2(FieldName.TipoMovimiento) = [Resource]._917075266
                             rowDetalle2(FieldName.DescuentoIncapacidad) = i.Descuento
                             rowDetalle2(FieldName.DiasIncapacidad) = i.DiasIncapacidad

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Names of the per-platform reports and their procedures; the first commit lacks their declarations, so each holds its own name.
+''' Names of the per-platform reports and their procedures, each holding its own name; the reports' attached templates (LoadFile) are not in the first commit and are blank placeholders.
 ''' </summary>
 Public NotInheritable Class BasicReportsByPlaform
     Public NotInheritable Class Platforms
@@ -13,31 +13,31 @@ Public NotInheritable Class BasicReportsByPlaform
                 End Class
                 Public NotInheritable Class FileAttachment
                     Public Const FileName As String = "FileName"
-                    Public Const LoadFile As String = "LoadFile"
+                    Public Shared ReadOnly LoadFile As Byte() = {}
                 End Class
                 Public NotInheritable Class FileAttachmentImport
                     Public Const FileName As String = "FileName"
-                    Public Const LoadFile As String = "LoadFile"
+                    Public Shared ReadOnly LoadFile As Byte() = {}
                 End Class
                 Public NotInheritable Class PlantillaAdjunt
                     Public Const FileName As String = "FileName"
-                    Public Const LoadFile As String = "LoadFile"
+                    Public Shared ReadOnly LoadFile As Byte() = {}
                 End Class
                 Public NotInheritable Class PlantillaAdjunta
                     Public Const FileName As String = "FileName"
-                    Public Const LoadFile As String = "LoadFile"
+                    Public Shared ReadOnly LoadFile As Byte() = {}
                 End Class
                 Public NotInheritable Class PlantillaSinImagenAdjunta
                     Public Const FileName As String = "FileName"
-                    Public Const LoadFile As String = "LoadFile"
+                    Public Shared ReadOnly LoadFile As Byte() = {}
                 End Class
                 Public NotInheritable Class PlantillaxclienteMayor
                     Public Const FileName As String = "FileName"
-                    Public Const LoadFile As String = "LoadFile"
+                    Public Shared ReadOnly LoadFile As Byte() = {}
                 End Class
                 Public NotInheritable Class Plantillaxprod
                     Public Const FileName As String = "FileName"
-                    Public Const LoadFile As String = "LoadFile"
+                    Public Shared ReadOnly LoadFile As Byte() = {}
                 End Class
             End Class
         End Class

@@ -1,10 +1,22 @@
 ''' <summary>
-''' Names of the foreign-trade catalogues; the first commit lacks their declarations, so each holds its own name.
+''' The foreign-trade catalogues' built-in data (records split by "|", fields by ";") and the
+''' module and code prefix of their books. The first commit holds no such data: each catalogue is a
+''' blank placeholder, so seeding its book from here stops at the first record (README).
 ''' </summary>
 Public NotInheritable Class Catalogos
-    Public Const Estados As String = "Estados"
-    Public Const FraccionesArancelarias As String = "FraccionesArancelarias"
-    Public Const Incoterms As String = "Incoterms"
-    Public Const NombreModulo As String = "NombreModulo"
-    Public Const PrefijoCodigo As String = "PrefijoCodigo"
+    Public Shared Function Estados() As String
+        Return String.Empty
+    End Function
+    Public Shared Function FraccionesArancelarias() As String
+        Return String.Empty
+    End Function
+    Public Shared Function Incoterms() As String
+        Return String.Empty
+    End Function
+    Public Shared Function NombreModulo() As String
+        Return NameOf(NombreModulo)
+    End Function
+    Public Shared Function PrefijoCodigo() As String
+        Return NameOf(PrefijoCodigo)
+    End Function
 End Class

@@ -1,9 +1,10 @@
 ''' <summary>
-''' Names of the SAT catalogue workbooks; the first commit lacks their declarations, so each holds its own name.
+''' The SAT catalogue workbooks built into the satellite. The first commit holds none of them: each
+''' is a blank placeholder, so loading a catalogue from its built-in copy fails (README).
 ''' </summary>
 Public NotInheritable Class ExcelTemplates
-    Public Const SATRegimenFiscal As String = "SATRegimenFiscal"
-    Public Const SATRiesgoPuesto As String = "SATRiesgoPuesto"
-    Public Const SATTipoContrato As String = "SATTipoContrato"
-    Public Const SATTipoDeduccion As String = "SATTipoDeduccion"
+    Public Shared ReadOnly SATRegimenFiscal As Byte() = {}
+    Public Shared ReadOnly SATRiesgoPuesto As Byte() = {}
+    Public Shared ReadOnly SATTipoContrato As Byte() = {}
+    Public Shared ReadOnly SATTipoDeduccion As Byte() = {}
 End Class

@@ -1,9 +1,19 @@
 ''' <summary>
-''' Names of the localities, currencies and municipalities catalogues; the first commit lacks their declarations, so each holds its own name.
+''' The localities, currencies and municipalities catalogues' built-in data (records split by "|")
+''' and the module of their books. The first commit holds no such data: each catalogue is a blank
+''' placeholder, so seeding its book from here stops at the first record (README).
 ''' </summary>
 Public NotInheritable Class rr_Metodos2
-    Public Const DatosLocalidades As String = "DatosLocalidades"
-    Public Const DatosMonedas As String = "DatosMonedas"
-    Public Const DatosMunicipios As String = "DatosMunicipios"
-    Public Const NombreModulo As String = "NombreModulo"
+    Public Shared Function DatosLocalidades() As String
+        Return String.Empty
+    End Function
+    Public Shared Function DatosMonedas() As String
+        Return String.Empty
+    End Function
+    Public Shared Function DatosMunicipios() As String
+        Return String.Empty
+    End Function
+    Public Shared Function NombreModulo() As String
+        Return NameOf(NombreModulo)
+    End Function
 End Class

@@ -71,7 +71,7 @@ Partial Public Class CLS_gMaestraDAL
 
 
             ' Se verifica si existe la tabla
-            If ExistsTable(conceptoTable) Then
+            If ExisteTabla(conceptoTable, ConnectionString) Then
                 ' SqlTipoCambio holds SQL text, not a value. It switches between the cds and mae
                 ' aliases, so any query that uses it must define whichever alias is picked.
                 SqlTipoCambio = "cds.TipoCambio"
@@ -197,7 +197,7 @@ Partial Public Class CLS_gMaestraDAL
 
 
             ' Se verifica si existe la tabla
-            If ExistsTable(conceptoTable) Then
+            If ExisteTabla(conceptoTable, ConnectionString) Then
                 SqlTipoCambio = "cds.TipoCambio"
             Else
                 SqlTipoCambio = "mae.TipoDeCambio"
@@ -317,7 +317,7 @@ Partial Public Class CLS_gMaestraDAL
 
 
             ' Se verifica si existe la tabla
-            If ExistsTable(conceptoTable) Then
+            If ExisteTabla(conceptoTable, ConnectionString) Then
                 SqlTipoCambio = "cds.TipoCambio"
             Else
                 SqlTipoCambio = "mae.TipoDeCambio"

@@ -91,7 +91,7 @@ Partial Public Class CLS_gMaestraDAL
             Dim ColumsDinamic As String = String.Empty
             TableQueryScript = DB.GetHeaderTableName(String.Format(TableName.gDocumento_Pro, TableName.gDocumento))
             TableGridScript = DB.GetHeaderTableName(TableName.gDocumento)
-            If a(TableResult) Then
+            If ExisteTabla(TableResult, ConnectionString) Then
                 TableResultado = "EmpresaVsSATAnual_Pro"
             Else
                 TableResultado = "EmpresaVsSATAnual"

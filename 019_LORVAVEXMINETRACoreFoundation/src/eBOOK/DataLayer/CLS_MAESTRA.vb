@@ -20,6 +20,16 @@ Namespace eBOOK.DataLayer
             Return If(String.IsNullOrEmpty(Book.HeaderTableName), String.Format("T_{0}", Book.Id), Book.HeaderTableName)
         End Function
 
+        ''' <summary>The header table of Guardata's gMaestra book.</summary>
+        Public Function GetHeaderTableName() As String
+            Return GetHeaderTableName(My.Resources.gMaestraTableResources.TableName)
+        End Function
+
+        ''' <summary>The header table of the book, for a caller inside a transaction (the catalogue is read on its own connection).</summary>
+        Public Function GetHeaderTableName(ByVal BookName As String, ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction) As String
+            Return GetHeaderTableName(BookName)
+        End Function
+
         ''' <summary>The detail table of the book (TD_Id when its entry names none, the name plus _DET for a book the catalogue does not hold).</summary>
         Public Function GetDetailTableName(ByVal BookName As String) As String
             Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(BookName)

@@ -19,7 +19,7 @@ Namespace eBook.BusinessLayer
         Public ReadOnly Property BookName As String
         Public ReadOnly Property ConnectionString As String
 
-        Private ReadOnly Transact As CLS_SqlCommandWithTransaction
+        Private Transact As CLS_SqlCommandWithTransaction
         Private ReadOnly HeaderName As String
         Private ReadOnly DetailName As String
         Private ReadOnly BookId As Integer
@@ -79,6 +79,12 @@ Namespace eBook.BusinessLayer
             HeaderTable.AcceptChanges()
             DetailsTable.AcceptChanges()
         End Sub
+
+        ''' <summary>Writes the changes as Update does, inside the caller's transaction.</summary>
+        Public Function Update(ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer
+            Transact = Transaction
+            Return Update()
+        End Function
 
         ''' <summary>
         ''' Writes the changes of both tables: new, changed and removed documents and lines. Returns
