@@ -122,7 +122,7 @@ Public Class CLS_Configurar_Formulario_BAL
                 .Description = "Componente"
                 .Documentation = "Componente"
                 .FieldName = "Componente"
-                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_SystemValues.TYPE_TEXT
+                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String
                 .isMandatory = True
                 .Length = 500
                 .Letter = String.Empty
@@ -140,7 +140,7 @@ Public Class CLS_Configurar_Formulario_BAL
                 .Description = "Formulario"
                 .Documentation = "Formulario"
                 .FieldName = "Formulario"
-                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_SystemValues.TYPE_TEXT
+                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String
                 .isMandatory = True
                 .Length = 500
                 .Letter = String.Empty
@@ -158,7 +158,7 @@ Public Class CLS_Configurar_Formulario_BAL
                 .Description = "Tipo"
                 .Documentation = "Tipo"
                 .FieldName = "Tipo"
-                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_SystemValues.TYPE_TEXT
+                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String
                 .isMandatory = True
                 .Length = 20
                 .Letter = String.Empty
@@ -176,7 +176,7 @@ Public Class CLS_Configurar_Formulario_BAL
                 .Description = "Estatus"
                 .Documentation = "Estatus"
                 .FieldName = "Estatus"
-                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_SystemValues.TYPE_TEXT
+                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String
                 .isMandatory = True
                 ' Estatus is stored as text of length 1, so it holds a single character.
                 .Length = 1
@@ -199,7 +199,7 @@ Public Class CLS_Configurar_Formulario_BAL
                 .FieldName = "Id"
                 ' Id uses the sequence type, so its value comes from a sequence rather than being
                 ' typed in.
-                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_SystemValues.TYPE_SEQUENCE
+                .FieldType = CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO
                 .isMandatory = True
                 .Length = 1
                 .Letter = String.Empty

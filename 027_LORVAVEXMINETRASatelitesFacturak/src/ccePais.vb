@@ -66,7 +66,7 @@ Public Class ccePais
             bookInfo.Description = "Cátalogo para países"
             bookInfo.IsForModule = True
             bookInfo.Name = Me.m_BookName
-            bookInfo.ModuleName = Utilerias.GetModuleName()
+            bookInfo.ModuleName = ModuleInformation.Facturak
 
             Dim template As New CLS_Template
             template.Description = Me.m_BookName

@@ -65,7 +65,7 @@ Public Class cceUnidadMedida
             Dim bookInfo As New CLS_BookInfo
             bookInfo.Description = "Catalogo Unidad de Medida"
             bookInfo.IsForModule = True
-            bookInfo.ModuleName = Utilerias.GetModuleName()
+            bookInfo.ModuleName = ModuleInformation.Facturak
             bookInfo.Name = Me.m_BookName
 
             Dim template As New CLS_Template

@@ -13,9 +13,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Public Shared ReadOnly Property A() As String
+        Public Shared ReadOnly Property Año() As String
             Get
-                Return ResourceManager.GetString("A", resourceCulture)
+                Return ResourceManager.GetString("Año", resourceCulture)
             End Get
         End Property
         Public Shared ReadOnly Property AcuseCancelado() As String

@@ -17,7 +17,7 @@ Namespace Business
             Try
                 Dim list_ds As New List(Of CLS_BookDataset)
 
-                Dim objlist_nomina As List(Of Nomina12.NominaEntity) = GetListObjectFromXMLFile12_2(FileName, Comprobante)
+                Dim objlist_nomina As List(Of Nomina12.NominaEntity) = GetNomina12List(FileName, Comprobante)
 
                 For Each objnomina As Nomina12.NominaEntity In objlist_nomina
 
@@ -46,7 +46,7 @@ Namespace Business
 
                             drow = ds.HeaderTable.NewRow
 
-                            drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                            drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
 
                             drow(FieldName.SubRFCLabora) = objSubContratacion.RfcLabora
                             drow(FieldName.SubPorcentajeTiempo) = objSubContratacion.PorcentajeTiempo
@@ -60,7 +60,7 @@ Namespace Business
                         'Deducciones
                         For Each objDeduccion As Nomina12.DeduccionEntity In objnomina.Deducciones.Deducciones
                             drow = ds.HeaderTable.NewRow
-                            drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                            drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
                             drow(FieldName.TipoMovimiento) = "D"
 
                             drow(FieldName.TipoPercepcion_Deduccion) = objDeduccion.TipoDeduccion
@@ -80,7 +80,7 @@ Namespace Business
                         'Percepciones
                         For Each objPercepcion As Nomina12.PercepcionEntity In objnomina.Percepciones.Percepciones
                             drow = ds.HeaderTable.NewRow
-                            drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                            drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
                             drow(FieldName.TipoMovimiento) = "P"
 
                             drow(FieldName.TipoPercepcion_Deduccion) = objPercepcion.TipoPercepcion
@@ -105,7 +105,7 @@ Namespace Business
                             If Not objPercepcion.HorasExtra Is Nothing Then
                                 For Each objHorasExtra As Nomina12.HorasExtraEntity In objPercepcion.HorasExtra
                                     drow = ds.HeaderTable.NewRow
-                                    drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                                    drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
 
                                     ' An H row repeats the parent percepción's clave and amounts,
                                     ' so sum importes over P rows only or the percepción is
@@ -130,7 +130,7 @@ Namespace Business
                             'Jubilacion
                             If Not objnomina.Percepciones.JubilacionPensionRetiro Is Nothing Then
                                 drow = ds.HeaderTable.NewRow
-                                drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                                drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
                                 drow(FieldName.TipoMovimiento) = "J"
                                 ' A zero amount is written as DBNull, so a paid zero and an absent
                                 ' value both read back as NULL; the same rule applies to every
@@ -146,7 +146,7 @@ Namespace Business
                             'SeparacionIndemnizacion
                             If Not objnomina.Percepciones.SeparacionIndemnizacion Is Nothing Then
                                 drow = ds.HeaderTable.NewRow
-                                drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                                drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
                                 drow(FieldName.TipoMovimiento) = "S"
                                 ' Zero becomes DBNull here as in the retirement rows, including
                                 ' zero years of service, so NULL cannot tell "none" apart from
@@ -167,7 +167,7 @@ Namespace Business
                     If Not objnomina.OtrosPagos Is Nothing AndAlso objnomina.OtrosPagos.Count > 0 Then
                         For Each otropago As Nomina12.OtroPagoEntity In objnomina.OtrosPagos
                             drow = ds.HeaderTable.NewRow
-                            drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                            drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
                             drow(FieldName.TipoMovimiento) = "O"
 
                             drow(FieldName.TipoOtroPago) = otropago.TipoOtroPago
@@ -196,7 +196,7 @@ Namespace Business
                     If Not objnomina.Incapacidades Is Nothing AndAlso objnomina.Incapacidades.Count > 0 Then
                         For Each incapacidad As Nomina12.IncapacidadEntity In objnomina.Incapacidades
                             drow = ds.HeaderTable.NewRow
-                            drow = SetRowFromEntity(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
+                            drow = Write_RowS(Comprobante, objnomina, ds.HeaderTable.NewRow(), UUID)
                             drow(FieldName.TipoMovimiento) = "I"
                             drow(FieldName.DiasIncapacidad) = incapacidad.DiasIncapacidad
                             drow(FieldName.TipoIncapacidad) = incapacidad.TipoIncapacidad

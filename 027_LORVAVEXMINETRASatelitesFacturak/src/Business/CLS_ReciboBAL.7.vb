@@ -187,7 +187,7 @@ Namespace Business
                     ' A missing file or malformed XML raises here, and the catch below wraps it.
                     bookDataset.ReadXml(fileName)
 
-                    nominas = pu(bookDataset, comprobante)
+                    nominas = CreateNomina12Object3_3_List(bookDataset, comprobante)
 
                     Return nominas
 

@@ -41,7 +41,7 @@ Namespace Business
             With rp
                 .Name = Reportes.ResumenMensual
                 .Description = "Muestra en forma de resumen los gastos (facturas) realizadas durante un mes (desglosado por día) de un año. Sólo se muestran los totales de gastos del mes"
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 ' The header stores an empty statement, so this definition carries no SQL text of
                 ' its own.
                 .SQLStatement = sSQLStatement
@@ -156,7 +156,7 @@ Namespace Business
             With rp
                 .Name = Reportes.ResumenAnual
                 .Description = "Muestra en forma de resumen los gastos (facturas) realizadas durante todos los meses de un año. Sólo se muestran los totales de gastos del mes"
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 .SQLStatement = sSQLStatement
             End With
 #End Region
@@ -244,7 +244,7 @@ Namespace Business
             With rp
                 .Name = Reportes.ResumenMensualCancelados
                 .Description = "Muestra en forma de resumen los gastos Canceladas (facturas) realizadas durante un mes (desglosado por día) de un año. Sólo se muestran los totales de gastos del mes"
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 .SQLStatement = sSQLStatement
             End With
 #End Region
@@ -418,7 +418,7 @@ Namespace Business
             With rp
                 .Name = strReporte
                 .Description = String.Format("Muestra el listado de documentos de tipo Ingreso ({0}) que se han emitido durante un rango de días", If(Satellite = 0, "Facturas", "Nominas"))
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 .SQLStatement = SqlFinal
             End With
 
@@ -481,7 +481,7 @@ Namespace Business
             With rp
                 .Name = strReporte
                 .Description = String.Format("Muestra el listado {0} que se han emitido durante un rango de días que se encuentran duplicados", If(Satellite = 0, "Facturas", "Nominas"))
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 .SQLStatement = sSQLStatement
             End With
 
@@ -545,7 +545,7 @@ Namespace Business
             With rp
                 .Name = strReporte
                 .Description = String.Format("Muestra el listado de {0} que se han emitido filtrados por fecha y opcionalmente por el folio", If(Satellite = 0, "Facturas", "Nominas"))
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 .SQLStatement = sSQLStatement
             End With
 
@@ -629,7 +629,7 @@ Namespace Business
                 ' Proveedores de Nomina que se han emitido en Nominas". With Satellite 0 the
                 ' middle part is empty, which leaves a double space.
                 .Description = String.Format("Muestra el listado de Pagos {0} {1} que se han emitido en {2}", If(Origen = "G", "de Proveedores", "de Clientes"), If(Satellite = 1, "de Nomina", String.Empty), If(Satellite = 0, "Facturas", "Nominas"))
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 .SQLStatement = sSQLStatement
                 ' Forcing the flag to True means this definition is saved on every call. It
                 ' replaces whatever name, description, SQL and filters were stored before.
@@ -727,7 +727,7 @@ Namespace Business
             With rp
                 .Name = Reportes.ResumenuAnualPagosG
                 .Description = "Muestra los pagos de documentos realizados durante un año ya sea facturas de gastos o recibos de gastos"
-                .ReportType = EntityObjects.CLS_ReportInfo.eReportType.Facturacion
+                .ReportType = CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.Facturacion
                 .SQLStatement = sSQLStatement
             End With
 #End Region

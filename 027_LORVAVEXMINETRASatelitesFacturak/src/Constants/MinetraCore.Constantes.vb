@@ -5,9 +5,9 @@ Namespace Global.MinetraCore
     ''' </summary>
     Public NotInheritable Class Constantes
         Public NotInheritable Class Campos
-            Public Const A As String = "A"
+            Public Const Año As String = "Año"
             Public Const AccionesOTitulos As String = "AccionesOTitulos"
-            Public Const Antig As String = "Antig"
+            Public Const Antigüedad As String = "Antigüedad"
             Public Const Banco As String = "Banco"
             Public Const Clave As String = "Clave"
             Public Const ClaveEntFed As String = "ClaveEntFed"

@@ -291,10 +291,10 @@ Namespace Data
                         f.Add(New CLS_FieldValues(FieldName.FechaDeEvento, Now, ModEnums.FieldType.Date))
                         f.Add(New CLS_FieldValues(FieldName.SolicitudId, .SolicitudId, ModEnums.FieldType.Long))
                         If Not String.IsNullOrWhiteSpace(_TableName) Then
-                            ' This passes CLS_BitacoraInfo.m_BookName rather than the overridable
+                            ' This passes m_BookName rather than the overridable
                             ' BookName, so a subclass that overrides BookName still writes to this
                             ' book here. The table guard above does use BookName.
-                            Return InsertinBook(CLS_BitacoraInfo.m_BookName, f, Nothing, ConnectionString)
+                            Return InsertinBook(m_BookName, f, Nothing, ConnectionString)
                         End If
                     End With
                 End If
@@ -360,7 +360,7 @@ Namespace Data
                         f.Add(New CLS_FieldValues(FieldName.Evento, .Evento))
                         f.Add(New CLS_FieldValues(FieldName.SolicitudId, .SolicitudId, ModEnums.FieldType.Long))
                         If Not String.IsNullOrWhiteSpace(_TableName) Then
-                            Return UpdateinBook(CLS_BitacoraInfo.m_BookName, f, Nothing, .Id, ConnectionString)
+                            Return UpdateinBook(m_BookName, f, Nothing, .Id, ConnectionString)
                         End If
                     End With
                 End If

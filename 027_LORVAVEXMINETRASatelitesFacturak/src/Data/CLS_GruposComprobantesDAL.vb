@@ -408,7 +408,7 @@ Namespace Data
                 }
                 Dim HeaderTable As String = billHandler.GetHeaderTableName(BookName)
                 Dim ItemsTable As String = billHandler.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DocumentosDefaultItemInfo.m_BookName)
-                Dim TipoTable As String = billHandler.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GruposNombresInfo.m_BookName)
+                Dim TipoTable As String = billHandler.GetHeaderTableName(CLS_GruposNombresDAL.m_BookName)
                 If Not String.IsNullOrEmpty(HeaderTable) Then
                     ' The group name comes from TipoTable and the invoice name from ItemsTable, so
                     ' both must resolve or no query runs.
@@ -458,7 +458,7 @@ Namespace Data
                 Dim sSatellite As String = If(Satellite = 1, "2", String.Empty)
                 Dim HeaderTable As String = billHandler.GetHeaderTableName(BookName)
                 Dim ItemsTable As String = billHandler.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DocumentosDefaultItemInfo.m_BookName & sSatellite)
-                Dim TipoTable As String = billHandler.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GruposNombresInfo.m_BookName & sSatellite)
+                Dim TipoTable As String = billHandler.GetHeaderTableName(CLS_GruposNombresDAL.m_BookName & sSatellite)
                 If Not String.IsNullOrEmpty(HeaderTable) Then
                     If Not String.IsNullOrEmpty(ItemsTable) AndAlso Not String.IsNullOrEmpty(TipoTable) Then
                         Dim sql As New System.Text.StringBuilder

@@ -13,3 +13,10 @@ Namespace Data
         Public Const cmSociosNegocio_Pro As String = "cmSociosNegocio_Pro"
     End Class
 End Namespace
+
+Namespace Data.Reflection
+    ''' <summary>The Guardata books that the receipts' queries read by name.</summary>
+    Friend NotInheritable Class BookName
+        Public Const Ingresos As String = "Ingresos"
+    End Class
+End Namespace

@@ -15,6 +15,8 @@ Public Class CLS_BitacoraMultimepresa_DAL
     ''' changing it moves the records to another book.
     ''' </summary>
     Public Const BookName As String = "BitacoraMultiempresa"
+    ''' <summary>The book name the business class hands on for a company's own copy of the log; the log itself is always written to BookName.</summary>
+    Public Property ExternalBookName As String
     Public HeaderTableName As String = String.Empty
     Public DetailTableName As String = String.Empty
     Public MaestraDAL As CLS_MAESTRA

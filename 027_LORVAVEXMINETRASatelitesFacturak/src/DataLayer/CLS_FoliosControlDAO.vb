@@ -30,8 +30,8 @@ Namespace DataLayer
         ''' sent in the SOAP header in SetFoliosControl.
         ''' </summary>
         Public Sub New()
-            _UserSB = BusinessLayer.CLS_Encryption.Encrypt(BusinessLayer.CLS_Encryption.AES256_Decrypt("4dd8chvHZZg3MDsUdoQROPSgwxDjNelMuYOMhJf4KzA="))
-            _PasswordSB = BusinessLayer.CLS_Encryption.Encrypt(BusinessLayer.CLS_Encryption.AES256_Decrypt("BrXvcxH36YpCleb2l09bWfkc3JaFy6Am4nhQ1LgpImU="))
+            _UserSB = PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(PROCNASA.BusinessLayer.CLS_Encryption.AES256_Decrypt("4dd8chvHZZg3MDsUdoQROPSgwxDjNelMuYOMhJf4KzA="))
+            _PasswordSB = PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(PROCNASA.BusinessLayer.CLS_Encryption.AES256_Decrypt("BrXvcxH36YpCleb2l09bWfkc3JaFy6Am4nhQ1LgpImU="))
         End Sub
 
 

@@ -48,14 +48,14 @@ Partial Public Class CLS_UserSucursalDAO
                 For Each row In dt.Rows
                     resultinfo = New CLS_UserSucursalInfo
                     With resultinfo
-                        .Id = CInt(row(CLS_UserSucursalInfo.m_FieldName_Id))
+                        .Id = CInt(row(CLS_UserSucursalInfo.FieldName.Id))
 
-                        If Not IsDBNull(row(CLS_UserSucursalInfo.m_FieldName_Usuario)) Then
-                            .Usuario = row(CLS_UserSucursalInfo.m_FieldName_Usuario)
+                        If Not IsDBNull(row(CLS_UserSucursalInfo.FieldName.Usuario)) Then
+                            .Usuario = row(CLS_UserSucursalInfo.FieldName.Usuario)
                         End If
 
-                        If Not IsDBNull(row(CLS_UserSucursalInfo.m_FieldName_Sucursal)) Then
-                            .Sucursal = row(CLS_UserSucursalInfo.m_FieldName_Sucursal)
+                        If Not IsDBNull(row(CLS_UserSucursalInfo.FieldName.Sucursal)) Then
+                            .Sucursal = row(CLS_UserSucursalInfo.FieldName.Sucursal)
                         End If
                     End With
                     ''agrega el objeto a la lista
@@ -88,8 +88,8 @@ Partial Public Class CLS_UserSucursalDAO
             If UserSucursalInfo IsNot Nothing Then
                 ListString = New List(Of CLS_FieldValues)
                 With UserSucursalInfo
-                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.m_FieldName_Usuario, .Usuario, ModEnums.FieldType.Str))
-                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.m_FieldName_Sucursal, .Sucursal, ModEnums.FieldType.Str))
+                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.FieldName.Usuario, .Usuario, ModEnums.FieldType.Str))
+                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.FieldName.Sucursal, .Sucursal, ModEnums.FieldType.Str))
                 End With
 
                 result = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(m_BookNamePrefix, ListString, Nothing, ConnectionString)
@@ -122,9 +122,9 @@ Partial Public Class CLS_UserSucursalDAO
                     Dim ListString As New List(Of CLS_FieldValues)
 
 
-                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.m_FieldName_Id, .Id, ModEnums.FieldType.Int))
-                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.m_FieldName_Usuario, .Usuario, ModEnums.FieldType.Str))
-                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.m_FieldName_Sucursal, .Sucursal, ModEnums.FieldType.Str))
+                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.FieldName.Id, .Id, ModEnums.FieldType.Int))
+                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.FieldName.Usuario, .Usuario, ModEnums.FieldType.Str))
+                    ListString.Add(New CLS_FieldValues(CLS_UserSucursalInfo.FieldName.Sucursal, .Sucursal, ModEnums.FieldType.Str))
 
                     result = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(m_BookNamePrefix, ListString, Nothing, UserSucursalInfo.Id)
 
@@ -155,7 +155,7 @@ Partial Public Class CLS_UserSucursalDAO
             If UserSucursalInfo IsNot Nothing Then
 
                 TableName = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(m_BookNamePrefix)
-                result = Procnasa.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("Delete from {0} Where " & CLS_UserSucursalInfo.m_FieldName_Usuario & " = '{1}' And " & CLS_UserSucursalInfo.m_FieldName_Sucursal & "='{2}'", TableName,
+                result = Procnasa.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("Delete from {0} Where " & CLS_UserSucursalInfo.FieldName.Usuario & " = '{1}' And " & CLS_UserSucursalInfo.FieldName.Sucursal & "='{2}'", TableName,
                                                                                      If(UserSucursalInfo.Usuario, String.Empty).Replace("'", "''"),
                                                                                      If(UserSucursalInfo.Sucursal, String.Empty).Replace("'", "''")), Me.ConnectionString)
             Else

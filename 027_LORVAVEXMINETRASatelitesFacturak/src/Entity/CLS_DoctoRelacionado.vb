@@ -227,5 +227,8 @@ Public Class CLS_DoctoRelacionado
 
     End Class
 
+
+    ''' <summary>Whether the related document's payment is subject to tax (Pagos 2.0).</summary>
+    Public Property ObjetoImpDR As String
 End Class
 End Namespace

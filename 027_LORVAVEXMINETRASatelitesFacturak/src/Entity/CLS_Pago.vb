@@ -438,5 +438,8 @@ Public Class CLS_Pago
 
     End Class
 
+
+    ''' <summary>The version of the payment complement (Pagos 1.0 or 2.0).</summary>
+    Public Property Version As String
 End Class
 End Namespace

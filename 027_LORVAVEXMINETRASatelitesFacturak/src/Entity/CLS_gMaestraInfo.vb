@@ -17,6 +17,8 @@ Public Class CLS_gMaestraInfo
         PROVEEDOR = 0
         ACREEDOR = 1
         CLIENTE = 2
+        INGRESO = 3
+        EGRESO = 4
     End Enum
     Public Enum FuncionesFenreVik
         UFN_GENERAR_REPORTE_PROVEEDOR = 0

@@ -100,6 +100,12 @@ Public Class CLS_Retencion
 
     End Class
 
+
+    ' The payment complement's tax fields (Pagos 2.0), which its data class writes and reads.
+    Public Property Retencion As String
+    Public Property TasaOCuota As String
+    Public Property TipoFactor As String
+    Public Property Base As Decimal
 End Class
 
 ''' <summary>
@@ -230,6 +236,10 @@ Public Class CLS_Traslado
         Public Const OperacionId As String = "OperacionId"
 
     End Class
+
+    ' The payment complement's tax fields (Pagos 2.0), which its data class writes and reads.
+    Public Property Traslado As String
+    Public Property Base As Decimal
 End Class
 
 

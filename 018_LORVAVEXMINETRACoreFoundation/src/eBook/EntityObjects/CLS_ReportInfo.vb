@@ -49,6 +49,7 @@ Public Class CLS_ReportInfo
         SqlStatement
         Standard
         Table
+        Facturacion
     End Enum
 
     Public Property Id As Integer

@@ -46,7 +46,7 @@ Namespace BusinessLayer.Complementos
                 With oBook
                     .Description = "Complemento INE"
                     .IsForModule = True
-                    .ModuleName = Minetra.App.ModuleName
+                    .ModuleName = ModuleInformation.Facturak
                     .Name = NameStructure
                 End With
                 Dim oTemplate As New CLS_Template

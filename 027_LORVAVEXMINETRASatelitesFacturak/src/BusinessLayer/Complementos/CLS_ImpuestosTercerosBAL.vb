@@ -31,7 +31,7 @@ Namespace BusinessLayer.Complementos
                 With oBook
                     .Description = "A cuenta de terceros"
                     .IsForModule = True
-                    .ModuleName = Minetra.App.ModuleName
+                    .ModuleName = ModuleInformation.Facturak
                     .Name = NameStructure
                 End With
                 Dim oTemplate As New CoreFoundation.eBook.BusinessLayer.CLS_Template

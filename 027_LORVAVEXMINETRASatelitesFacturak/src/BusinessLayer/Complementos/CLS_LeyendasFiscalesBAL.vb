@@ -32,7 +32,7 @@ Namespace BusinessLayer.Complementos
                 With oBook
                     .Description = "Leyendas Fiscales"
                     .IsForModule = True
-                    .ModuleName = Minetra.App.ModuleName
+                    .ModuleName = ModuleInformation.Facturak
                     .Name = NameStructure
                 End With
                 Dim oTemplate As New CLS_Template

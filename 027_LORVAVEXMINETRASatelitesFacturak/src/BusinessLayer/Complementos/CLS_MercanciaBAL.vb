@@ -56,7 +56,7 @@ Public Class CLS_MercanciaBAL
                 ' together.
                 .Description = EncryptedStrings.GetString(917177352)
                 .IsForModule = True
-                .ModuleName = AssemblyModule.GetModuleName()
+                .ModuleName = ModuleInformation.Facturak
                 .Name = _Name
             End With
             Dim _Template As CLS_Template = New CLS_Template

@@ -43,7 +43,7 @@ Public Class CLS_PartesTercerosBAL
                 ' together.
                 .Description = EncryptedStrings.GetString(917179324)
                 .IsForModule = True
-                .ModuleName = AssemblyModule.GetModuleName()
+                .ModuleName = ModuleInformation.Facturak
                 .Name = _Name
             End With
             Dim _Template As CLS_Template = New CLS_Template
