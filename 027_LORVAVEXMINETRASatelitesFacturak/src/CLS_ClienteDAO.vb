@@ -800,7 +800,7 @@ Public Class CLS_ClienteDAO
             Dim ckienf As New CLS_ClientInfo
             ckienf.RFC = "XAXX010101000"
             Dim ck As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL
-            Dim lista As List(Of CLS_ClientInfo) = ck.FindBy(ckienf)
+            Dim lista As List(Of CLS_ClientInfo) = ck.Search(ckienf)
             If lista Is Nothing OrElse lista.Count <= 0 Then
                 Dim info As New CLS_ClientInfo
                 info.Calle = "N/A"
@@ -819,14 +819,14 @@ Public Class CLS_ClienteDAO
                 info.Referencia = "N/A"
                 info.RFC = "XAXX010101000"
 
-                ck.Insert(info)
+                ck.InsertRecord(info)
             End If
 
             ' The second client is checked on its own and is inserted even when the first already
             ' existed. It is not reached if the first step threw.
             Dim ckienf2 As New CLS_ClientInfo
             ckienf2.RFC = "XEXX010101000"
-            lista = ck.FindBy(ckienf2)
+            lista = ck.Search(ckienf2)
             If lista Is Nothing OrElse lista.Count <= 0 Then
                 Dim info As New CLS_ClientInfo
                 info.Calle = "N/A"
@@ -843,7 +843,7 @@ Public Class CLS_ClienteDAO
                 info.Referencia = "N/A"
                 info.RFC = "XEXX010101000"
 
-                ck.Insert(info)
+                ck.InsertRecord(info)
             End If
 
         Catch ex As Exception

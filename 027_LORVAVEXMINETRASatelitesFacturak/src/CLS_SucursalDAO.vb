@@ -413,7 +413,7 @@ Public Class CLS_SucursalDAO
                     If Not _table Is Nothing Then
                         If _table.Count > 0 Then
                             For Each _td As LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.CLS_TabEstInfo In _table
-                                _hlp.Delete(_td.Id)
+                                _hlp.DeleteLogic(_td.Id)
                             Next
                         End If
                     End If

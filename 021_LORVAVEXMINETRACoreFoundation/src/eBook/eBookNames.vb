@@ -56,6 +56,14 @@ Namespace eBook.EntityObjects
             Public Const ftTEXTO As String = "TEXTO"
             Public Const ftMEMO As String = "MEMO"
         End Class
+
+        ''' <summary>The sections of a template's fields: the header (encabezado) is "E".</summary>
+        Public NotInheritable Class SectType
+            Private Sub New()
+            End Sub
+
+            Public Const TEMPLATE_SECTION_END As Char = "E"c
+        End Class
     End Class
 
     ''' <summary>Field types under the names of the satellites' older field definitions.</summary>

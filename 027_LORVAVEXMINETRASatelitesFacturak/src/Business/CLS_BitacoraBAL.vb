@@ -42,6 +42,15 @@ Namespace Business
                 ("SolicitudId", "SolicitudId", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False)})
         End Function
 
+        ''' <summary>Stores the log entry: updated when it has an Id, else inserted. Returns its Id.</summary>
+        Public Function Save(ByVal BitacoraInfo As CLS_BitacoraInfo) As Integer
+            If BitacoraInfo.Id > 0 Then
+                dq.Update(BitacoraInfo)
+                Return BitacoraInfo.Id
+            End If
+            Return dq.Insert(BitacoraInfo)
+        End Function
+
     End Class
 
 End Namespace

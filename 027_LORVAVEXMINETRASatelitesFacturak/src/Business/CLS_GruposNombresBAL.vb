@@ -39,6 +39,15 @@ Namespace Business
                 ("AnioGrupo", "AnioGrupo", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
         End Function
 
+        ''' <summary>Stores the group's name in the database of that connection: updated when it has an Id, else inserted. Returns its Id.</summary>
+        Public Function Save(ByVal GruposNombresInfo As Entity.CLS_GruposNombresInfo, ByVal ConnectionString As String) As Integer
+            If GruposNombresInfo.Id > 0 Then
+                dq.Update(GruposNombresInfo, ConnectionString)
+                Return GruposNombresInfo.Id
+            End If
+            Return dq.Insert(GruposNombresInfo, ConnectionString)
+        End Function
+
     End Class
 
 End Namespace

@@ -26,6 +26,15 @@ Namespace Business
                 ("importe", "importe", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False)})
         End Function
 
+        ''' <summary>Stores the withheld tax in the database of that connection: updated when it has an Id, else inserted. Returns its Id.</summary>
+        Public Function Save(ByVal gRetencionesInfo As CLS_gRetencionesInfo, ByVal ConnectionString As String) As Integer
+            If gRetencionesInfo.Id > 0 Then
+                dq.Update(gRetencionesInfo, ConnectionString)
+                Return gRetencionesInfo.Id
+            End If
+            Return dq.Insert(gRetencionesInfo, ConnectionString)
+        End Function
+
     End Class
 
 End Namespace

@@ -29,6 +29,16 @@ Namespace Business
                 ("importe", "importe", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
         End Function
 
+        ''' <summary>Stores the transferred tax in the database of that connection: updated when it has an Id, else inserted. Returns its Id.</summary>
+        Public Function Save(ByVal gTrasladosInfo As CLS_gTrasladosInfo, ByVal ConnectionString As String) As Integer
+            If gTrasladosInfo.Id > 0 Then
+                dq.ConnectionString = ConnectionString
+                dq.Update(gTrasladosInfo)
+                Return gTrasladosInfo.Id
+            End If
+            Return dq.Insert(gTrasladosInfo, ConnectionString)
+        End Function
+
     End Class
 
 End Namespace

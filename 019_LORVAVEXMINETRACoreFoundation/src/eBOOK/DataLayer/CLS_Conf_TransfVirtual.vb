@@ -29,6 +29,12 @@ Namespace eBOOK.DataLayer
         Public Property Service_Name As String = String.Empty
         Public Property ProveedorBD As Integer
 
+        ''' <summary>The database servers a virtual book reads from (ProveedorBD).</summary>
+        Public Enum ProveedorBDV
+            SQLSERVER = 0
+            ORACLE = 1
+        End Enum
+
         Public ReadOnly Property KeyColNames As String()
             Get
                 Return UKeyCol.Split({","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(k) k.Trim()).ToArray()

@@ -110,5 +110,9 @@ Namespace eBOOK.DataLayer
         Public Shared Function SimpleHelp_FindBy(ByVal Template As CLS_Template) As CLS_Template()
             Return FindBy(Template)
         End Function
+        ''' <summary>The last column letter given to the template's fields (as the book engine's template gives it).</summary>
+        Public Function GetLastLetter(ByVal TemplateId As Integer) As String
+            Return New eBook.BusinessLayer.CLS_Template().GetLastLetter(TemplateId)
+        End Function
     End Class
 End Namespace

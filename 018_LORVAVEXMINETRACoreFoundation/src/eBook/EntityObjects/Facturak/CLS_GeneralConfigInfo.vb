@@ -96,6 +96,10 @@ Namespace eBook.EntityObjects.Facturak
             CFDI_Grupo_DECICO = 23
             CFDI_Profesional_MisCuentas = 24
             CFDI_ServiciosAdmonCFD = 25
+            SF = SolucionFactible
+            EcomercioDigital = ComercioDigital
+            ePlanning = 26
+            FacturacionModerna = 27
         End Enum
 
         Public Enum eTipoClientePago
