@@ -37,7 +37,7 @@ Namespace Global.MinetraCore
             Public Const NominaPercepcion As String = "NominaPercepcion"
             Public Const NominaPercepciones As String = "NominaPercepciones"
             Public Const NominaReceptor As String = "NominaReceptor"
-            Public Const NumA As String = "NumA"
+            Public Const NumAñosServicio As String = "NumAñosServicio"
             Public Const NumDiasPagados As String = "NumDiasPagados"
             Public Const NumEmpleado As String = "NumEmpleado"
             Public Const NumSeguridadSocial As String = "NumSeguridadSocial"

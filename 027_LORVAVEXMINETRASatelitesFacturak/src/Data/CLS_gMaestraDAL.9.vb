@@ -171,7 +171,7 @@ Partial Public Class CLS_gMaestraDAL
 					FieldValues.Add(New CLS_FieldValues(FieldName.xml, .XML, ModEnums.FieldType.Varchar))
 					FieldValues.Add(New CLS_FieldValues(FieldName.tipoComprobante, .TipoComprobante, ModEnums.FieldType.Varchar))
 
-					FieldValues.Add(New CLS_FieldValues(FieldName.agrupacion_id, CStr(.AgrupacionId), ModEnums.FieldType.Decimal))
+					FieldValues.Add(New CLS_FieldValues(FieldName.AgrupacionId, CStr(.AgrupacionId), ModEnums.FieldType.Decimal))
 					FieldValues.Add(New CLS_FieldValues(FieldName.Año, CStr(.Año), ModEnums.FieldType.Decimal))
 					FieldValues.Add(New CLS_FieldValues(FieldName.Mes, .Mes, ModEnums.FieldType.Varchar))
 					' Booleans are written as 1 or 0.

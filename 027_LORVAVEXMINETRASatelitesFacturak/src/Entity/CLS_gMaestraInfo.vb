@@ -246,6 +246,11 @@ Public Class CLS_gMaestraInfo
                 Return NameOf(Mes)
             End Get
         End Property
+        Public Shared ReadOnly Property Addenda As String
+            Get
+                Return NameOf(Addenda)
+            End Get
+        End Property
         Public Shared ReadOnly Property AgrupacionId As String
             Get
                 Return NameOf(AgrupacionId)
