@@ -136,7 +136,7 @@ Public Class CLS_CompaniaDAO
 
             Dim NewDocumentNumber As Integer = 0
 
-            NewDocumentNumber = DataLayer.Functions.InsertinBook(m_BookNamePrefix, ListFieldValues, Nothing)
+            NewDocumentNumber = eBOOK.DataLayer.Functions.InsertinBook(m_BookNamePrefix, ListFieldValues, Nothing)
 
             Return NewDocumentNumber
 
@@ -173,7 +173,7 @@ Public Class CLS_CompaniaDAO
 
             ' Id is not sent as a field. It only selects the row to change, so it must hold the
             ' stored record's Id, e.g. from GetCompaniaInfo.
-            UpdatedDocumentNumber = DataLayer.Functions.UpdateinBook(m_BookNamePrefix, ListFieldValues, Nothing, CompaniaInfo.Id)
+            UpdatedDocumentNumber = eBOOK.DataLayer.Functions.UpdateinBook(m_BookNamePrefix, ListFieldValues, Nothing, CompaniaInfo.Id)
 
             Return UpdatedDocumentNumber
         Catch ex As Exception

@@ -422,7 +422,7 @@ Partial Public Class CLS_gComprobanteDAL
                     hd = oMaestra.GetHeaderTableName(BookName)
 
                     If Not String.IsNullOrWhiteSpace(hd) Then
-                        Return Functions.InsertWithDetail(BookName, headervalues, Detallevalues, ConnectionString)
+                        Return Functions.InsertinBook(BookName, headervalues, Detallevalues, ConnectionString)
                     End If
                 End With
 
@@ -515,7 +515,7 @@ Partial Public Class CLS_gComprobanteDAL
                 hd = oMaestra.GetHeaderTableName(BookName, Transaction)
 
                 If Not String.IsNullOrWhiteSpace(hd) Then
-                    Return Functions.InsertWithDetail(BookName, headervalues, Detallevalues, Transaction)
+                    Return Functions.InsertinBook(BookName, headervalues, Detallevalues, Transaction)
                 End If
             End With
 
@@ -575,7 +575,7 @@ Partial Public Class CLS_gComprobanteDAL
                     hd = oMaestra.GetHeaderTableName(BookName)
 
                     If Not String.IsNullOrWhiteSpace(hd) Then
-                        Return Functions.InsertWithDetail(BookName, headervalues, Nothing, ConnectionString)
+                        Return Functions.InsertinBook(BookName, headervalues, Nothing, ConnectionString)
                     End If
                 End With
 
@@ -665,7 +665,7 @@ Partial Public Class CLS_gComprobanteDAL
                     hd = oMaestra.GetHeaderTableName(BookName)
 
                     If Not String.IsNullOrWhiteSpace(hd) Then
-                        Return Functions.UpdateWithDetail(BookName, headervalues, Detallevalues, gComprobanteInfo.Id, ConnectionString)
+                        Return Functions.UpdateinBook(BookName, headervalues, Detallevalues, gComprobanteInfo.Id, ConnectionString)
                     End If
                 End With
 
@@ -761,7 +761,7 @@ Partial Public Class CLS_gComprobanteDAL
                 hd = oMaestra.GetHeaderTableName(BookName, Transaction)
 
                 If Not String.IsNullOrWhiteSpace(hd) Then
-                    Return Functions.InsertWithDetail(BookName, headervalues, Detallevalues, Transaction)
+                    Return Functions.InsertinBook(BookName, headervalues, Detallevalues, Transaction)
                 End If
             End With
 

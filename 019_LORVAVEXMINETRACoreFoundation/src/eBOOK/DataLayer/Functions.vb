@@ -102,7 +102,7 @@ Namespace eBOOK.DataLayer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = Conn}
             Dim Table As String = Maestra.GetHeaderTableName(BookName)
             Dim BookId As Integer = New CLS_Conf_Bloq(Conn).GetBookId(BookName)
-            Dim Number As Integer = Convert.ToInt32(GetValue(Conn, String.Format("SELECT COALESCE(MAX([{1}]), 0) + 1 FROM [{0}]", Table, DocumentNumberField)))
+            Dim Number As Integer = Convert.ToInt32(Value(Conn, String.Format("SELECT COALESCE(MAX([{1}]), 0) + 1 FROM [{0}]", Table, DocumentNumberField)))
             Dim Names As New List(Of String) From {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField}
             Dim Parameters As New List(Of Object) From {Number, Number, Number, BookId, 0}
             For Each Field As CLS_FieldValues In Values
@@ -110,7 +110,7 @@ Namespace eBOOK.DataLayer
                 Names.Add(Field.FieldName)
                 Parameters.Add(Field.DatabaseValue())
             Next
-            Execute(Conn, String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", Table, String.Join(", ", Names.Select(Function(n) "[" & n & "]")),
+            Run(Conn, String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", Table, String.Join(", ", Names.Select(Function(n) "[" & n & "]")),
                                         String.Join(", ", Enumerable.Range(0, Names.Count).Select(Function(i) "@p" & i.ToString()))), Parameters.ToArray())
             SaveDetails(Conn, Maestra.GetDetailTableName(BookName), BookId, Number, Details)
             Return Number
@@ -137,11 +137,11 @@ Namespace eBOOK.DataLayer
             Next
             Dim Changed As Integer = 0
             If Sets.Count > 0 Then
-                Changed = Execute(Conn, String.Format("UPDATE [{0}] SET {1} WHERE [{2}] = @p0", Table, String.Join(", ", Sets), DocumentNumberField), Parameters.ToArray())
+                Changed = Run(Conn, String.Format("UPDATE [{0}] SET {1} WHERE [{2}] = @p0", Table, String.Join(", ", Sets), DocumentNumberField), Parameters.ToArray())
             End If
             If Details IsNot Nothing Then
                 Dim DetailTable As String = Maestra.GetDetailTableName(BookName)
-                Execute(Conn, String.Format("DELETE FROM [{0}] WHERE [{1}] = @p0", DetailTable, DocumentNumberField), CInt(DocumentId))
+                Run(Conn, String.Format("DELETE FROM [{0}] WHERE [{1}] = @p0", DetailTable, DocumentNumberField), CInt(DocumentId))
                 SaveDetails(Conn, DetailTable, New CLS_Conf_Bloq(Conn).GetBookId(BookName), CInt(DocumentId), Details)
             End If
             Return Changed
@@ -163,10 +163,56 @@ Namespace eBOOK.DataLayer
                     Names.Add(Field.FieldName)
                     Parameters.Add(Field.DatabaseValue())
                 Next
-                Execute(Conn, String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", DetailTable, String.Join(", ", Names.Select(Function(n) "[" & n & "]")),
+                Run(Conn, String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", DetailTable, String.Join(", ", Names.Select(Function(n) "[" & n & "]")),
                                             String.Join(", ", Enumerable.Range(0, Names.Count).Select(Function(i) "@p" & i.ToString()))), Parameters.ToArray())
             Next
         End Sub
+
+        ''' <summary>The caller's transaction that this thread's book writes join (set by the overloads that take one).</summary>
+        <ThreadStatic> Private Joined As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction
+
+        Private Function JoinedCommand(ByVal Sql As String, ByVal Values() As Object) As SqlClient.SqlCommand
+            Dim Command As New SqlClient.SqlCommand(Sql, Joined.Connection, Joined.Transaction)
+            For i As Integer = 0 To Values.Length - 1
+                Command.Parameters.AddWithValue("@p" & i.ToString(), If(Values(i), DBNull.Value))
+            Next
+            Return Command
+        End Function
+
+        Private Function Run(ByVal Conn As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As Integer
+            If Joined Is Nothing Then Return Execute(Conn, Sql, Values)
+            Using Command As SqlClient.SqlCommand = JoinedCommand(Sql, Values)
+                Return Command.ExecuteNonQuery()
+            End Using
+        End Function
+
+        Private Function Value(ByVal Conn As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As Object
+            If Joined Is Nothing Then Return GetValue(Conn, Sql, Values)
+            Using Command As SqlClient.SqlCommand = JoinedCommand(Sql, Values)
+                Dim Result As Object = Command.ExecuteScalar()
+                Return If(IsDBNull(Result), Nothing, Result)
+            End Using
+        End Function
+
+        ''' <summary>Stores a new document as InsertinBook does, inside the caller's transaction.</summary>
+        Public Function InsertinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), ByVal Details As List(Of List(Of CLS_FieldValues)), ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction) As Integer
+            Joined = Transaction
+            Try
+                Return InsertinBook(BookName, Values, Details, CStr(Nothing))
+            Finally
+                Joined = Nothing
+            End Try
+        End Function
+
+        ''' <summary>Changes a document as UpdateinBook does, inside the caller's transaction.</summary>
+        Public Function UpdateinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), ByVal Details As List(Of List(Of CLS_FieldValues)), ByVal DocumentId As Long, ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction) As Integer
+            Joined = Transaction
+            Try
+                Return UpdateinBook(BookName, Values, Details, DocumentId, CStr(Nothing))
+            Finally
+                Joined = Nothing
+            End Try
+        End Function
 
     End Module
 End Namespace
