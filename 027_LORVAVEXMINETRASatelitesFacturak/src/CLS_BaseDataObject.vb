@@ -90,7 +90,7 @@ Public Class CLS_BaseDataObject
 
     End Function
 
-    Function ExecuteDatatable(ByVal CommandText As String, ByVal ParamNames As String(), ByVal ParamValues As Object()) As DataTable
+    Function ExecuteDatatable(ByVal CommandText As String, Optional ByVal ParamNames As String() = Nothing, Optional ByVal ParamValues As Object() = Nothing) As DataTable
         Dim Result = New DataTable
 
         Dim con As SqlClient.SqlConnection
