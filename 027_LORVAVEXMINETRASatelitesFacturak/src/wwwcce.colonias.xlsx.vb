@@ -25,7 +25,7 @@ Public Class cceColonias
             tField.Description = "c_CodSAT"
             tField.Documentation = "Código de Colonia Asignado por Sat"
             tField.FieldName = "c_CodSAT"
-            tField.FieldType = enumstr
+            tField.FieldType = CLS_Template_Fields.TYPE_String
             tField.Hide = False
             tField.Length = 5
             tField.isMandatory = True
@@ -43,7 +43,7 @@ Public Class cceColonias
             tField.Description = "Cp"
             tField.Documentation = "Código Postal d la Colonia"
             tField.FieldName = "Cp"
-            tField.FieldType = enumstr
+            tField.FieldType = CLS_Template_Fields.TYPE_String
             tField.Hide = False
             tField.Length = 6
             tField.isMandatory = True
@@ -61,7 +61,7 @@ Public Class cceColonias
             tField.Description = "Nombre"
             tField.Documentation = "Nombre d la Colonia"
             tField.FieldName = "Nombre"
-            tField.FieldType = enumstr
+            tField.FieldType = CLS_Template_Fields.TYPE_String
             tField.Hide = False
             tField.Length = 300
             tField.isMandatory = False

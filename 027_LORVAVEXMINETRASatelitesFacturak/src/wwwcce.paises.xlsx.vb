@@ -25,7 +25,7 @@ Public Class cceCodigosPostales
             tField.Description = "c_CodSAT"
             tField.Documentation = "Código de Estado Asignado por SAT"
             tField.FieldName = "c_CodSAT"
-            tField.FieldType = enumstr
+            tField.FieldType = CLS_Template_Fields.TYPE_String
             tField.Hide = False
             tField.Length = 6
             tField.isMandatory = True
@@ -43,7 +43,7 @@ Public Class cceCodigosPostales
             tField.Description = "CP"
             tField.Documentation = "Código del Estado"
             tField.FieldName = "CP"
-            tField.FieldType = enumstr
+            tField.FieldType = CLS_Template_Fields.TYPE_String
             tField.Hide = False
             tField.Length = 3
             tField.isMandatory = True
@@ -61,7 +61,7 @@ Public Class cceCodigosPostales
             tField.Description = "Municipio"
             tField.Documentation = "Nombre del Estado (Continente sin Texto)"
             tField.FieldName = "Municipio"
-            tField.FieldType = enumstr
+            tField.FieldType = CLS_Template_Fields.TYPE_String
             tField.Hide = False
             tField.Length = 3
             tField.isMandatory = True
@@ -79,7 +79,7 @@ Public Class cceCodigosPostales
             tField.Description = "CodigoEstado"
             tField.Documentation = "Código del Sat del Continente"
             tField.FieldName = "CodigoEstado"
-            tField.FieldType = enumstr
+            tField.FieldType = CLS_Template_Fields.TYPE_String
             tField.Hide = False
             tField.Length = 3
             tField.isMandatory = False

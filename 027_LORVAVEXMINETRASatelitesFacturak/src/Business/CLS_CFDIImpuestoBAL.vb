@@ -11,6 +11,10 @@ Namespace Business
 ''' </summary>
 Public Class CLS_CFDIImpuestoBAL
     ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    ' The catalogue's built-in workbook, which the first commit lacks: a blank placeholder.
+    Private Shared Function GetCFDIImpuestoFile() As Byte()
+        Return {}
+    End Function
     Private Const ALIAS_ESTADO_DESCARGA As String = "ALIAS_ESTADO_DESCARGA"
     Private Const CFDI_IMPUESTO As String = "CFDI_IMPUESTO"
     Private Const CFDI_IMPUESTO_FILE As String = "CFDI_IMPUESTO_FILE"

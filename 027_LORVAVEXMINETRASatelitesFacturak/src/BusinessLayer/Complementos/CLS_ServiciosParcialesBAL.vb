@@ -87,7 +87,7 @@ Public Class CLS_ServiciosParcialesBAL
                 .Description = "Servicios Parciales"
                 ' The module is read when this call runs, so the book is tied to whichever module
                 ' is current at that moment.
-                .ModuleName = Core.CLS_AppInfo.CurrentModule
+                .ModuleName = ModuleInformation.Facturak
                 .IsForModule = True
                 .Name = _bookName
             End With
