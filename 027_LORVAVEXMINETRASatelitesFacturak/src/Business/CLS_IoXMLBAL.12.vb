@@ -32,7 +32,7 @@ Namespace Business
                 Dim BitacoraInfo As New CLS_BitacoraInfo
                 Dim ComplementosPagosBAL As CLS_ComplementosPagosBAL
                 Try
-                    Dim ComprobanteBAL As New CLS_ComprobanteBAL
+                    Dim ComprobanteBAL As New BusinessLayer.CLS_ComprobanteBAL
                     Dim gComprobanteInfo As New CLS_gComprobanteInfo
                     Dim ReciboBAL As New CLS_ReciboBAL
 
@@ -472,7 +472,7 @@ Namespace Business
                     ' One log object is reused for every UUID. The Catch only refills its fields
                     ' when Evento is empty, so a failure can keep values left by an earlier UUID.
                     Dim BitacoraInfo As New CLS_BitacoraInfo
-                    Dim CfdComprobanteBAL As New CLS_ComprobanteBAL
+                    Dim CfdComprobanteBAL As New BusinessLayer.CLS_ComprobanteBAL
                     Dim CompObj As New CLS_gComprobanteInfo
                     Dim xIndex As Integer = 0
 

@@ -57,6 +57,8 @@ Namespace eBook.EntityObjects.Facturak
             CFDI_4_0 = Version_4_0_CFDI_PAC_2022
             CFDI_V4 = Version_4_0_CFDI_PAC_2022
             Ver40 = Version_4_0_CFDI_PAC_2022
+            VERSION_33 = Version_3_3_CFDI_PAC_2017
+            CFDI_40 = Version_4_0_CFDI_PAC_2022
         End Enum
 
         Public Enum ePSECFDI
