@@ -109,7 +109,7 @@ Namespace Business
                 BitacoraMultiempresa.FechaInicio = DateTime.Now
 
                 If Not Files Is Nothing AndAlso Files.Count > 0 Then
-                    Dim bco As New CLS_GeneralConfigBAL
+                    Dim bco As New Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL
                     Dim gc As Entity.CLS_GeneralConfigInfo = bco.GetGeneralConfig
                     ' With MoveXML off, both paths are empty strings. IIf evaluates both branches,
                     ' so gc.ImportErrorPath and gc.ImportProcesedPath are read either way.

@@ -150,7 +150,7 @@ Namespace Business
                     Dim AgrupacionesBAL As New CLS_AgrupacionesBAL With {
                         .ConnectionString = GuardataonnectionString
                     }
-                    Dim GeneralConfigBAL As New CLS_GeneralConfigBAL With {
+                    Dim GeneralConfigBAL As New Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL With {
                         .ConnectionString = GuardataonnectionString
                     }
                     Dim GeneralConfigEntity = GeneralConfigBAL.GetGeneralConfig

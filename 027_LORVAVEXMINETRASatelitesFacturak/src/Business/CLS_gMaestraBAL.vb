@@ -117,6 +117,13 @@ Namespace Business
             End Set
         End Property
 
+        ''' <summary>The book that dd reads and writes.</summary>
+        Public ReadOnly Property BookName As String
+            Get
+                Return dd.BookName
+            End Get
+        End Property
+
         Private m_gMaestraDAL As CLS_gMaestraDAL
         Public Property gMaestraDAL As CLS_gMaestraDAL
             Get
