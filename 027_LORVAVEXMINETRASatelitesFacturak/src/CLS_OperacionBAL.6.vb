@@ -28,7 +28,7 @@ Partial Public Class CLS_OperacionBAL
     ''' taxes from the lines, adds local taxes and complements, then nudges the IVA by cents so that
     ''' Total equals the sum of its parts.
     ''' </summary>
-    Public Function Convert2Comprobante33(OperacionInfo As CLS_OperacionInfo, EmisorInfo As CLS_CompaniaInfo, AddendaInfo As CLS_AddendaInfo) As CFDLib.Entities.Cfd33.Comprobante
+    Public Function Convert2Comprobante33(OperacionInfo As CLS_OperacionInfo, EmisorInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo, AddendaInfo As CLS_AddendaInfo) As CFDLib.Entities.Cfd33.Comprobante
         Dim comprobanteCFD As CFDLib.Entities.Cfd33.Comprobante
         Try
             If OperacionInfo Is Nothing Then

@@ -188,7 +188,7 @@ Partial Public Class CLS_OperacionBAL
 
         Dim ComprobanteInfo As New CLS_ComprobanteInfo
 
-        Dim CompaniaInfo As CLS_CompaniaInfo = (New CLS_CompaniaBAL With {.ConnectionString = ConnectionString}).GetCompaniaInfo
+        Dim CompaniaInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = (New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = ConnectionString}).GetCompaniaInfo
         If CompaniaInfo Is Nothing Then Throw New Exception("No puede obtenerse la configuración general de la compañía.")
 
         Dim Comprobante As Object

@@ -73,6 +73,13 @@ Partial Public Class CLS_OperacionDAO
     End Function
 
     ''' <summary>
+    ''' The form its callers use: outside a transaction they pass an empty text.
+    ''' </summary>
+    Public Function UpdateStatusGenerado(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Transaction As String) As Integer
+        Return UpdateStatusGenerado(OperacionInfo, CType(Nothing, CLS_SqlCommandWithTransaction))
+    End Function
+
+    ''' <summary>
     ''' Writes only the local cancellation flag and date. The SAT columns are changed by the two
     ''' CFDI methods below.
     ''' </summary>

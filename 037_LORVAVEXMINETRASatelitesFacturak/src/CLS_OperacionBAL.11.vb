@@ -77,8 +77,8 @@ Partial Public Class CLS_OperacionBAL
                 MOD_General.gGeneralConfig = generalConfigBAL.LoadGeneralConfiguracion()
             End If
             'Tomar datos de la compañia
-            Dim companiaBAL As New CLS_CompaniaBAL With {.ConnectionString = Me.ConnectionString}
-            Dim companiaInfo As CLS_CompaniaInfo = companiaBAL.GetCompaniaInfo
+            Dim companiaBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = Me.ConnectionString}
+            Dim companiaInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = companiaBAL.GetCompaniaInfo
             If companiaInfo Is Nothing Then
                 Throw New Exception("No existen datos de la compañia. Favor de revisar su configuración.")
             End If

@@ -98,7 +98,7 @@ Partial Public Class CLS_OperacionBAL
             '
             ' Creamos la Entidad Comprobante de eFactura/eCFD
             '
-            Dim EntidadComprobante As New Global.CFDLib.Entities.Cfd33.Comprobante
+            Dim EntidadComprobante As New Scisa.eFact.BusinessObjects.Comprobante
             ' The date part comes from the invoice date and the time part from the current clock.
             ' For example, an invoice dated on the 5th and generated at 14:30:10 is stamped on the
             ' 5th at 14:30:10.
@@ -193,7 +193,7 @@ Partial Public Class CLS_OperacionBAL
             ' Finalmente generamos el CFD y lo guardamos.
             '
             Try
-                Dim EntidadCFD As Global.CFDLib.CFD
+                Dim EntidadCFD As Scisa.eFact.BusinessObjects.CFD
 
                 ' Sign may return Nothing. That case is turned into the retry message below
                 ' instead of a null reference.

@@ -22,4 +22,11 @@ namespace CFDLib.Enumerations
         ISR,
         IVA
     }
+
+    /// <summary>Currency names that mean the national currency (amounts need no exchange rate).</summary>
+    public static class monedas
+    {
+        public const string MXN = "MXN";
+        public const string PESOS = "PESOS";
+    }
 }

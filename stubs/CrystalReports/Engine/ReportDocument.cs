@@ -28,6 +28,32 @@ namespace CrystalDecisions.CrystalReports.Engine
             FileName = filename;
         }
 
+        public void Load(string filename)
+        {
+            Load(filename, OpenReportMethod.OpenReportByDefault);
+        }
+
+        /// <summary>The parameters the report declares: those given a value so far (the stand-in reads no layout).</summary>
+        public ParameterFields ParameterFields
+        {
+            get
+            {
+                ParameterFields fields = new ParameterFields();
+                fields.AddRange(DataDefinition.ParameterFields);
+                return fields;
+            }
+        }
+
+        public PrintOptions PrintOptions { get; } = new PrintOptions();
+
+        /// <summary>The container the report sits in (component site).</summary>
+        public System.ComponentModel.ISite Site { get; set; }
+
+        /// <summary>The stand-in renders nothing, so it sends nothing to the printer.</summary>
+        public void PrintToPrinter(int nCopies, bool collated, int startPageN, int endPageN)
+        {
+        }
+
         public void SetParameterValue(string name, object val)
         {
             ParameterFieldDefinition field = DataDefinition.ParameterFields.Find(p => string.Equals(p.Name, name, StringComparison.OrdinalIgnoreCase));
