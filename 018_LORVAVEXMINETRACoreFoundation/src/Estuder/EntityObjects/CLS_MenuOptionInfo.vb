@@ -28,6 +28,11 @@ Public Class CLS_MenuOptionInfo
 
     Private mID As Integer
     Private mMenuId As Integer
+    ''' <summary>The kinds of menu item (ItemType), as the option types number them.</summary>
+    Public Enum eMenuItemType
+        Report = CLS_OptionTypeInfo.eMinetraElement.Reporte
+    End Enum
+
     Private mItemType As Integer
     ''' <summary>
     ''' These strings start as String.Empty, so reading them before a row is loaded gives an empty

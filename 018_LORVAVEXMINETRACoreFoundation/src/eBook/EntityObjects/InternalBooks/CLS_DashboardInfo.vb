@@ -34,6 +34,8 @@ Public Class CLS_DashboardInfo
         DashboardsDeUsuario = 0
         DashboardsDeLosModulos = 1
         DashboardsInternos = 2
+        ''' <summary>A dashboard whose layout is an XML document.</summary>
+        XML = 3
     End Enum
 
 End Class
