@@ -386,7 +386,7 @@ Namespace Business
             ' This reads RFC, NumEmpleado and ConceptoPago back from the row. Those fields must be
             ' filled before this line. The period dates are passed as they came in, before the
             ' 1753 replacement.
-            Recibo(FieldName.ClaveNomina) = GetNominaPeriodicidad(CStr(Recibo(FieldName.RFC)), CStr(Recibo(FieldName.NumEmpleado)), InvoiceEntity.FechaInicialPago, InvoiceEntity.FechaFinalPago, CStr(Recibo(FieldName.ConceptoPago)), tipo)
+            Recibo(FieldName.ClaveNomina) = CreateClavenomina12(CStr(Recibo(FieldName.RFC)), CStr(Recibo(FieldName.NumEmpleado)), InvoiceEntity.FechaInicialPago, InvoiceEntity.FechaFinalPago, CStr(Recibo(FieldName.ConceptoPago)), tipo)
             Recibo(FieldName.SalarioBaseCotApor) = InvoiceEntity.SalarioBaseCotApoor
             Recibo(FieldName.RiesgoPuesto) = InvoiceEntity.RiesgoPuesto
             Recibo(FieldName.SalarioDiarioIntegrado) = InvoiceEntity.SalarioDiarioIntegrado

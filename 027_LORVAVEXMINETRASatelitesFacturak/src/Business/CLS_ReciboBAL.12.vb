@@ -135,7 +135,7 @@ Partial Public Class CLS_ReciboBAL
         ' Must run after RFC, NumEmpleado and ConceptoPago are set, because it reads them back
         ' from the row. A DBNull NumEmpleado (no Receptor) becomes "" through ToString. The dates
         ' passed are the entity's raw ones, not the values replaced above.
-        dataRow(FieldName.ClaveNomina) = GetClaveNomina(dataRow(FieldName.RFC).ToString().Trim(), dataRow(FieldName.NumEmpleado).ToString().Trim(), NominaEntity.FechaInicialPago, NominaEntity.FechaFinalPago, dataRow(FieldName.ConceptoPago).ToString().Trim(), CveNomina)
+        dataRow(FieldName.ClaveNomina) = CreateClavenomina12(dataRow(FieldName.RFC).ToString().Trim(), dataRow(FieldName.NumEmpleado).ToString().Trim(), NominaEntity.FechaInicialPago, NominaEntity.FechaFinalPago, dataRow(FieldName.ConceptoPago).ToString().Trim(), CveNomina)
 
         dataRow(FieldName.DiasHorasExtra) = MinetraLogic.Strings.MinetraFormatMessage("msg_00112")
         dataRow(FieldName.HorasExtra) = MinetraLogic.Strings.MinetraFormatMessage("msg_00112")

@@ -24,7 +24,7 @@ Namespace Business
                 ' BookName and ConnectionString come from the class instance, so both must be set
                 ' before this call.
                 ds = New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(BookName, CoreFoundation.eBook.BusinessLayer.CLS_BookDataset.eBookTypes.Nomina, Nothing, ConnectionString)
-                oNomina = GetStructureNomina12(FileName, Comprobante)
+                oNomina = GetNomina12Entity(FileName, Comprobante)
 
                 If BookName = CoreFoundation.eBook.BusinessLayer.CLS_BookDataset.NOMINA_BOOK_LABEL Then
                     'Se buscar si ya existe el comprobante fiscal

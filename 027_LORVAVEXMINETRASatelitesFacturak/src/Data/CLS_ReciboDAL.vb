@@ -323,7 +323,7 @@ Public Class CLS_ReciboDAL
     ''' <summary>
     ''' Any exception is caught here, so the caller gets no signal whether a row was updated.
     ''' </summary>
-    Sub ChkIfIsInDB(ByVal claveNomina As String)
+    Function ChkIfIsInDB(ByVal claveNomina As String) As Boolean
         Try
             Dim _objCLS_bOOK As New CLS_MAESTRA
             _objCLS_bOOK.ConnectionString = _connectionString
@@ -331,11 +331,11 @@ Public Class CLS_ReciboDAL
             ' "Simple".
             _HeaderTableName = _objCLS_bOOK.GetHeaderTableName(BookName & "Simple")
             ' Every row with this ClaveNomina is flagged, not only one.
-            SqlHelper.ExecuteNonQuery(String.Format("Update {0} SET IsInGuardata = 1 WHERE ClaveNomina='{1}'", _HeaderTableName, Replace(claveNomina, "'", "''")), _connectionString)
+            Return SqlHelper.ExecuteNonQuery(String.Format("Update {0} SET IsInGuardata = 1 WHERE ClaveNomina='{1}'", _HeaderTableName, Replace(claveNomina, "'", "''")), _connectionString) > 0
         Catch ex As Exception
-
+            Return False
         End Try
-    End Sub
+    End Function
 #End Region
 
 #Region "Recibos de nomina"

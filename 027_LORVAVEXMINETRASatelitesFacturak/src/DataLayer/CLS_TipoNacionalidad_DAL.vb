@@ -55,7 +55,7 @@ Namespace DataLayer
 				Dim db As New CLS_MAESTRA() With {.ConnectionString = ConnectionString}
 				' The table name is formatted into the query text, so BookName must remain a fixed
 				' constant.
-				Dim Table = SqlHelper.ExecuteDatatable(What:=String.Format(VERY_STRICT_QUERIES.GetItemsFromTable, BookName), ConnectionString:=ConnectionString)
+				Dim Table = SqlHelper.ExecuteDatatable(String.Format(VERY_STRICT_QUERIES.GetItemsFromTable, BookName), ConnectionString)
 				Return Table
 			Catch ex As Exception
 				Throw ex

@@ -14,6 +14,8 @@ Namespace Entity
 ''' assignment.
 ''' </summary>
 Public Class CLS_ReciboInfo
+    ''' <summary>The program section under which the receipts' attached files are kept (the receipts' origin in Guardata).</summary>
+    Public Const PROGRAM_SEC As String = "Recibos de Nómina"
 
     Public Property Id As Integer
     Public Property Folio As String

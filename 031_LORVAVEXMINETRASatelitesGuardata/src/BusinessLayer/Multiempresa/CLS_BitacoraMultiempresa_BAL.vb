@@ -361,7 +361,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
 
         ' The shared query holds a "<Bitacora>" placeholder that is replaced with the header table
         ' name MAESTRA resolves for BookName, so the table is looked up at run time.
-        Dim ReportStatement As String = Satelites.Guardata.Core.DataLayer.Multiempresa.CLS_BitacoraMultimepresa_DAL.GetQueryBitacoraByExecute().Replace("<Bitacora>", TableName)
+        Dim ReportStatement As String = Global.LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Guardata.Multiempresa.CLS_BitacoraMultimepresa_DAL.GetQueryBitacoraByExecute().Replace("<Bitacora>", TableName)
 
         Dim BAL_Report As New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
         With BAL_Report
