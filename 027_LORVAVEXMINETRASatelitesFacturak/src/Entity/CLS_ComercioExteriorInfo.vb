@@ -37,14 +37,14 @@ Namespace Entity
         ''' <summary>
         ''' Each instance gets its own child objects; none are shared between instances.
         ''' </summary>
-        Public Property Emisor As New CLS_Emisor
-        Public Property Propietario As New CLS_Propietario
-        Public Property Receptor As New CLS_Receptor
+        Public Property Emisor As New EntityObjects.Complementos.CLS_Emisor
+        Public Property Propietario As New EntityObjects.Complementos.CLS_Propietario
+        Public Property Receptor As New EntityObjects.Complementos.CLS_Receptor
         Public Property Destinatario As New CLS_Destinatario
         ''' <summary>
         ''' Starts empty, never Nothing.
         ''' </summary>
-        Public Property Mercancias As New List(Of CLS_Mercancia)
+        Public Property Mercancias As New List(Of EntityObjects.Complementos.CLS_Mercancia)
 
         ''' <summary>
         ''' The three operation ids are 0 when not linked.

@@ -12,7 +12,7 @@ Public Class CLS_Destinatario
     ''' Created with the recipient, so Domicilio is never Nothing unless a caller sets it that way.
     ''' It has no entry in FieldNames or Fields; its columns come from CLS_DomicilioDestinatario.
     ''' </summary>
-    Private _Domicilio As New CLS_DomicilioDestinatario
+    Private _Domicilio As New EntityObjects.Complementos.CLS_Domicilio
 
     Public Property NumRegIdTrib() As String
         Get
@@ -50,11 +50,11 @@ Public Class CLS_Destinatario
         End Set
     End Property
 
-    Public Property Domicilio() As CLS_DomicilioDestinatario
+    Public Property Domicilio() As EntityObjects.Complementos.CLS_Domicilio
         Get
             Return _Domicilio
         End Get
-        Set(ByVal value As CLS_DomicilioDestinatario)
+        Set(ByVal value As EntityObjects.Complementos.CLS_Domicilio)
             _Domicilio = value
         End Set
     End Property

@@ -342,7 +342,7 @@ Namespace DataLayer.Guardata
                 res.Receptor.Domicilio.CodigoPostal = IIf(Not IsDBNull(dt("CodigoPostal1")), dt("CodigoPostal1").ToString(), String.Empty)
 
                 'Destinatario del comercio exterior
-                res.Destinatario = New Global.CFDLib.Entities.ComercioExteriorConstruccion.CLS_Destinatario()
+                res.Destinatario = New CLS_Destinatario()
                 res.Destinatario.NumRegIdTrib = IIf(Not IsDBNull(dt("NumRegIdTrib3")), dt("NumRegIdTrib3").ToString(), String.Empty)
                 res.Destinatario.Rfc = IIf(Not IsDBNull(dt("rfc3")), dt("rfc3").ToString(), String.Empty)
                 res.Destinatario.Curp = IIf(Not IsDBNull(dt("Curp3")), dt("Curp3").ToString(), String.Empty)
@@ -413,7 +413,7 @@ Namespace DataLayer.Guardata
                         fields.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.TipoCambioUSD, CStr(.TipoCambioUSD), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.num))
                         fields.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.TotalUSD, CStr(.TotalUSD), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.num))
                         fields.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Observaciones, .Observaciones, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.int))
-                        fields.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName5.NumRegIdTrib, .Propietario.NumRegIdTrib, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.int))
+                        fields.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName5.PropietarioNumRegIdTrib, .Propietario.NumRegIdTrib, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.int))
                         fields.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName5.ResidenciaFiscal, .Propietario.ResidenciaFiscal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.int))
 
                         'DomicilioEmisor
