@@ -361,9 +361,9 @@ Partial Public Class CLS_IoXMLBAL
 
                             ' Any version other than "3.3" is treated as 3.2.
                             If ComprobanteInfo.Version = "3.3" Then
-                                comprobante = CreategComprobanteObject(discRow, GuardataObject.ID, "3.3", String.Empty)
+                                comprobante = CreategComprobanteObject(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.3", String.Empty)
                             Else
-                                comprobante = CreategComprobanteObject(discRow, GuardataObject.ID, "3.2", String.Empty)
+                                comprobante = CreategComprobanteObject(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.2", String.Empty)
                             End If
                             'Aquí se actualiza el CFDXML Detalle/Traslados/Retenciones de cada Concepto si es tipo de CFDI Ingreso/Egreso
                             ComprobanteBal.Save(comprobante, sqlTransaction)
@@ -379,14 +379,14 @@ Partial Public Class CLS_IoXMLBAL
                             If ComprobanteInfo.Version = "3.3" Then
                                 Dim discComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CStr(discRow("XmlFilePath")))
                                 If discComprobante.Impuestos.Traslados.Count > 0 Then
-                                    Dim ListgTras As List(Of CLS_gTrasladosInfo) = ImpuestosTrasladosComprobante(discRow, GuardataObject.ID, "3.3")
+                                    Dim ListgTras As List(Of CLS_gTrasladosInfo) = ImpuestosTrasladosComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.3")
                                     For Each obj As CLS_gTrasladosInfo In ListgTras
                                         TrasladosBAL.Save(obj, ConnectionString)
                                     Next
                                 End If
 
                                 If discComprobante.Impuestos.Retenciones.Count > 0 Then
-                                    Dim ListgRet As List(Of CLS_gRetencionesInfo) = ImpuestosRetencionesComprobante(discRow, GuardataObject.ID, "3.3")
+                                    Dim ListgRet As List(Of CLS_gRetencionesInfo) = ImpuestosRetencionesComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.3")
                                     For Each obj2 As CLS_gRetencionesInfo In ListgRet
                                         RetencionesBAL.Save(obj2, ConnectionString)
                                     Next
@@ -394,14 +394,14 @@ Partial Public Class CLS_IoXMLBAL
                             Else
                                 Dim discComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(CStr(discRow("XmlFilePath")))
                                 If discComprobante.Impuestos.Traslados.Count > 0 Then
-                                    Dim ListgTras As List(Of CLS_gTrasladosInfo) = ImpuestosTrasladosComprobante(discRow, GuardataObject.ID, "3.2")
+                                    Dim ListgTras As List(Of CLS_gTrasladosInfo) = ImpuestosTrasladosComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.2")
                                     For Each obj As CLS_gTrasladosInfo In ListgTras
                                         TrasladosBAL.Save(obj, ConnectionString)
                                     Next
                                 End If
 
                                 If discComprobante.Impuestos.Retenciones.Count > 0 Then
-                                    Dim ListgRet As List(Of CLS_gRetencionesInfo) = ImpuestosRetencionesComprobante(discRow, GuardataObject.ID, "3.2")
+                                    Dim ListgRet As List(Of CLS_gRetencionesInfo) = ImpuestosRetencionesComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.2")
                                     For Each obj2 As CLS_gRetencionesInfo In ListgRet
                                         RetencionesBAL.Save(obj2, ConnectionString)
                                     Next
@@ -504,7 +504,7 @@ Partial Public Class CLS_IoXMLBAL
                         'Se pasan estos valores que pide el objeto pero no existe en la tabla de los complementos por lo se dejan Vacios
                         'El objeto a llenar tiene mas campos de los que se necesitan por lo que los faltantes se pasan vacios
 
-                        complete = CreategComprobanteObject(discRow, GuardataObject.ID, "3.3", String.Empty)
+                        complete = CreategComprobanteObject(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.3", String.Empty)
                         comprobante.Save(complete, sqlTransaction)
 
                         Bitacora = FillBitacoraObject(GuardataObject)
