@@ -15,10 +15,8 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
 
 Partial Public Class CLS_OperacionBAL
-    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-    Private Const BookId As String = "BookId"
-    Private Const BuscarSucursal As String = "BuscarSucursal"
-    Private Const m_SeriesBookId As String = "m_SeriesBookId"
+    ''' <summary>The books of the series, read before a CFDI is made; related CFDIs given by folio are looked up in them.</summary>
+    Private m_SeriesBookId As New List(Of Integer)
 
     ''' <summary>
     ''' Genera el CFD a partir de una OperacionInfo usando CFD3 de LORVAVEX
@@ -126,7 +124,7 @@ Partial Public Class CLS_OperacionBAL
 
             'verificar fecha de expiracion
             objCertificadoBAL.NotifyCertificateExpiration(CertificadoInfo, EstuderConfig)
-            m_SeriesBookId = m_OperacionBAL.GetSeriesBookId()
+            m_SeriesBookId = m_OperacionDAO.GetSeriesBookId()
 
             ' This transaction covers the serie lookup, the invoice-control reservation and the
             ' voucher save. It stays open through sealing and stamping.

@@ -50,7 +50,7 @@ Partial Public Class CLS_OperacionBAL
             Dim SucursalDao As BusinessLayer.CLS_SucursalBAL = New BusinessLayer.CLS_SucursalBAL
             ' Only the first branch in this list supplies the time zone. An empty list throws when
             ' indexed below, and that error reaches the caller through the Catch.
-            Dim Sucursales = SucursalDao.GetSucursales().Where(AddressOf BuscarSucursal).ToList()
+            Dim Sucursales = SucursalDao.GetSucursales().Where(Function(s) s.Id = OperacionInfo.Sucursal.Id).ToList()
 
             ' The day comes from InvoiceDate and the time from the machine clock. This Date has
             ' unspecified Kind, so the conversion below treats it as machine local time and moves
@@ -134,7 +134,7 @@ Partial Public Class CLS_OperacionBAL
                             .Importe /= Convert.ToDouble(OperacionInfo.Paridad)
                         End If
                         If Not String.IsNullOrEmpty(detalleCFD.Pedimento.Trim()) Then
-                            .InformacionAduanera = Me.CLS_infoPedimento(detalleCFD.Pedimento, detalleCFD.FhaPedimento, detalleCFD.AduanaPedimento)
+                            .InformacionAduanera = Me.InformacionAduanera(detalleCFD.AduanaPedimento, detalleCFD.FhaPedimento, detalleCFD.Pedimento)
                         End If
 
                         If Not String.IsNullOrEmpty(detalleCFD.CuentaPredial.Trim()) Then
@@ -348,7 +348,7 @@ Partial Public Class CLS_OperacionBAL
                 comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Add(tLocal)
                 comprobante.Complemento.ImpuestosLocales.TotaldeTraslados = tLocal.Importe
             End If
-            comprobante.ComplementoDetallista = Me.CLS_Addenda(OperacionInfo, AddendaInfo)
+            comprobante.ComplementoDetallista = Me.InformeComplementoDetallistaAddenda(OperacionInfo, AddendaInfo)
 
             ' Each supplement below is attached only when its lookup returns something, and all of
             ' them share one Complemento with the local taxes. Notarios is looked up by operation

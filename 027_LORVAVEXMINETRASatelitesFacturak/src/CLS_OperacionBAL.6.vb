@@ -51,7 +51,7 @@ Partial Public Class CLS_OperacionBAL
             Dim sucursalBal = New BusinessLayer.CLS_SucursalBAL
             ' A branch with BranchID must exist. An empty list makes zona(0) throw, and that error
             ' surfaces through the outer wrapper.
-            Dim zona As List(Of CLS_SurcursalInfo) = sucursalBal.GetSucursales.Where(Function(w) w.Id = OperacionInfo.BranchID).ToList
+            Dim zona As List(Of CLS_SurcursalInfo) = sucursalBal.GetSucursales.Where(Function(w) w.Id = OperacionInfo.Sucursal.Id).ToList
 
             Dim date_server As Date = OperacionInfo.InvoiceDate
             ' The invoice keeps its stored day but takes the current time of day. The
@@ -129,7 +129,7 @@ Partial Public Class CLS_OperacionBAL
                         ' folio and looked up in this book. A folio with no match aborts the whole
                         ' invoice.
                         If uuid.Length < 36 Then
-                            Dim UUIDEncontrado As String = m_OperacionDAO.GetUUIDByNoControl(uuid, BookId)
+                            Dim UUIDEncontrado As String = m_OperacionDAO.GetUUIDByNoControl(uuid, m_SeriesBookId)
                             If Not String.IsNullOrEmpty(UUIDEncontrado) Then
                                 Dim cfdiRelacionado As New CFDLib.Entities.Cfd33.CfdiRelacionado
                                 cfdiRelacionado.UUID = UUIDEncontrado.Trim
@@ -494,7 +494,7 @@ Partial Public Class CLS_OperacionBAL
                 End If
 
                 If Not String.IsNullOrEmpty(partida.Pedimento.Trim) Then
-                    nuevoConcepto.InformacionAduanera = GetInformacionAduanera(partida.Pedimento, partida.FhaPedimento, partida.AduanaPedimento)
+                    nuevoConcepto.InformacionAduanera = InformacionAduanera33(partida.Pedimento, partida.FhaPedimento, partida.AduanaPedimento)
                 End If
 
                 If Not String.IsNullOrEmpty(partida.CuentaPredial.Trim) Then

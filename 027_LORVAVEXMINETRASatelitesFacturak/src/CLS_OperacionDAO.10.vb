@@ -171,7 +171,7 @@ Partial Public Class CLS_OperacionDAO
                         End If
                         ' Detail lines are loaded last, only when a header row exists, and receive
                         ' the filled header object.
-                        .Detalle = LoadDetails(TipoInfo, _OperacionInfo)
+                        .Detalle = GetOperacionDetalle(TipoInfo, _OperacionInfo)
                     End With
                 End If
             End If

@@ -74,7 +74,7 @@ Partial Public Class CLS_OperacionDAO
                     OperacionInfo.UUIDCFDIRelacionado = IIf(Not IsDBNull(datRow.Item("RELACION_FOLIO")), datRow.Item("RELACION_FOLIO"), String.Empty)
                     ' This must run after Id is set, because detail lines are looked up by
                     ' that Id.
-                    OperacionInfo.Detalle = GetOperacionDetalle(OperacionInfo.Id, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
+                    OperacionInfo.Detalle = GetDetalle(OperacionInfo.Id, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
                 End If
             End If
 

@@ -191,7 +191,7 @@ Partial Public Class CLS_OperacionDAO
                         eOperacionInfo.ImpuestosLocales = CType(dr("TM_IMPUESTOS_LOCALES"), String)
                     End If
 
-                    eOperacionInfo.Detalle = GetDetalle(SerieInfo, eOperacionInfo)
+                    eOperacionInfo.Detalle = GetOperacionDetalle(SerieInfo, eOperacionInfo)
 
                 End If
             End If

@@ -342,7 +342,7 @@ Namespace BusinessLayer
                                 If ComprobanteInfo.Email IsNot String.Empty Then
 
                                     If mMailTemplateInfo.SendByWebService Then
-                                        Dim mMinetraToolService As New MinetraToolService.Service1()
+                                        Dim mMinetraToolService As New LORVAVEX.MINETRA.Satelites.Facturak.MinetraToolService.Service1()
                                         Dim mQrCodeName = mDestination.Substring(InStrRev(mDestination, "\"))
 
                                         mMinetraToolService.SendInvoiceEmail(mEstuderConfig.SmtpServer,

@@ -14,9 +14,9 @@ Namespace eBOOK.DataLayer
         ''' The header table of the book: the one its catalogue entry names, T_Id when it names
         ''' none, or the book's own name for a book the catalogue does not hold.
         ''' </summary>
-        Public Function GetHeaderTableName(ByVal BookName As String) As String
-            Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(BookName)
-            If Book Is Nothing Then Return BookName
+        Public Function GetHeaderTableName(ByVal LibraryName As String) As String
+            Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(LibraryName)
+            If Book Is Nothing Then Return LibraryName
             Return If(String.IsNullOrEmpty(Book.HeaderTableName), String.Format("T_{0}", Book.Id), Book.HeaderTableName)
         End Function
 
