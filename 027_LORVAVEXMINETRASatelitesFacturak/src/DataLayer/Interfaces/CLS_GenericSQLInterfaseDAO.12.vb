@@ -54,7 +54,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     Dim dtGenericSql = SqlHelper.ExecuteDatatable(strSql.ToString, ConnectionString)
                     If Not dtGenericSql Is Nothing Then
                         If dtGenericSql.Rows.Count > 0 Then
-                            SQLOperation = GetFillGenericSQLInterfaseImportDatasource(dtGenericSql.Rows(0))
+                            SQLOperation = critericiaPopulate(dtGenericSql.Rows(0))
                             ' The raw header and detail tables are kept as copies alongside the
                             ' mapped fields.
                             SQLOperation.dtFacturaEncabezado = dtGenericSql.Copy
@@ -69,7 +69,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                                     For Each detailRow As DataRow In dtGenericSql_Detalle.Rows
                                         ' Every detail is mapped with the header's currency and
                                         ' exchange rate, the rate converted to Double.
-                                        SQLOperation.Detalle.Add(GetFillGenericSQLInterfaseImportDetalleDatasource(detailRow, SQLOperation.Moneda, Convert.ToDouble(SQLOperation.Paridad)))
+                                        SQLOperation.Detalle.Add(MapBuild_OperacionDetalleInfo(detailRow, SQLOperation.Moneda, Convert.ToDouble(SQLOperation.Paridad)))
                                     Next
                                 End If
                             End If

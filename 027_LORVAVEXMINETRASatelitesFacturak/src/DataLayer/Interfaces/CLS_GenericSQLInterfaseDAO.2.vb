@@ -48,7 +48,7 @@ Namespace DataLayer.Interfaces
 
                         If dtEncabezado IsNot Nothing Then
                             If dtEncabezado.Rows.Count > 0 Then
-                                Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = LoadEncabezadoInfoFromDataRow(dtEncabezado.Rows(0))
+                                Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = critericiaPopulate(dtEncabezado.Rows(0))
                                 ' The With block above still refers to the caller's object,
                                 ' because With evaluates its target once. Code below this line
                                 ' uses the SQLOperation variable by name, so it writes to the
@@ -77,7 +77,7 @@ Namespace DataLayer.Interfaces
                                             ' Each line is loaded with the header's currency and
                                             ' exchange rate. The header must therefore already be
                                             ' loaded into SQLOperation.
-                                            SQLOperation.Detalle.Add(LoadDetalleInfoFromDataRow(drDetalle, SQLOperation.Moneda, SQLOperation.Paridad))
+                                            SQLOperation.Detalle.Add(MapBuild_OperacionDetalleInfo(drDetalle, SQLOperation.Moneda, SQLOperation.Paridad))
                                         Next
                                     End If
                                 End If
@@ -306,7 +306,7 @@ Namespace DataLayer.Interfaces
 
                         If dtEncabezado IsNot Nothing Then
                             If dtEncabezado.Rows.Count > 0 Then
-                                Dim oPago As Facturak.EntityObjects.Complementos.CLS_Pago = LoadPagoEncabezadoInfoFromDataRow(dtEncabezado.Rows(0))
+                                Dim oPago As Facturak.EntityObjects.Complementos.CLS_Pago = FillFacturasServiciosCreditoPagos(dtEncabezado.Rows(0))
                                 SQLOperation = oPago
                             End If
                         End If
@@ -348,7 +348,7 @@ Namespace DataLayer.Interfaces
                     If Not dtDetail Is Nothing Then
                         If dtDetail.Rows.Count > 0 Then
                             For Each drCorpus As DataRow In dtDetail.Rows
-                                dtDetailInfo = LoadPagoDoctoRelacionadoInfoFromDataRow(drCorpus)
+                                dtDetailInfo = MapBuild_DocumentoRelacionadoInfo(drCorpus)
                                 dtDetailComplemento.Add(dtDetailInfo)
                             Next
                         End If
@@ -419,7 +419,7 @@ Namespace DataLayer.Interfaces
 
                 If dtEncabezado IsNot Nothing Then
                     If dtEncabezado.Rows.Count > 0 Then
-                        Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = LoadEncabezadoInfoFromDataRow(dtEncabezado.Rows(0))
+                        Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = critericiaPopulate(dtEncabezado.Rows(0))
                         oGenericInfo = oSalesHeaderInfo
                         oGenericInfo.dtFacturaEncabezado = dtEncabezado.Copy
 
@@ -434,7 +434,7 @@ Namespace DataLayer.Interfaces
                                 oGenericInfo.dtFacturaDetalle = dtEncabezado.Copy
 
                                 For Each drDetalle As DataRow In dtEncabezado.Rows
-                                    oGenericInfo.Detalle.Add(LoadDetalleInfoFromDataRow(drDetalle, oGenericInfo.Moneda, oGenericInfo.Paridad))
+                                    oGenericInfo.Detalle.Add(MapBuild_OperacionDetalleInfo(drDetalle, oGenericInfo.Moneda, oGenericInfo.Paridad))
                                 Next
                             End If
                         End If

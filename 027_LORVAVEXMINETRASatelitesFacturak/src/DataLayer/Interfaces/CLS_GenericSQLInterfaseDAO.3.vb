@@ -31,7 +31,7 @@ Namespace DataLayer.Interfaces
                     If tableOrdenVenta.Rows.Count > 0 Then
                         'pasa la cabecera de la o.v
 
-                        operacion = Me.FillObjectOperationInterfase(tableOrdenVenta.Rows(0))
+                        operacion = Me.critericiaPopulate(tableOrdenVenta.Rows(0))
                         ' The copy keeps the header table, because tableOrdenVenta is reused below
                         ' for the detail rows.
                         operacion.dtFacturaEncabezado = tableOrdenVenta.Copy()
@@ -57,7 +57,7 @@ Namespace DataLayer.Interfaces
                                     ' Each line is converted with the header's currency and
                                     ' exchange rate, so the header must be filled before this
                                     ' loop.
-                                    operacion.Detalle.Add(Me.FillObjectOperationDetalleInterfase(rowArticulos, operacion.Moneda, operacion.Paridad))
+                                    operacion.Detalle.Add(Me.MapBuild_OperacionDetalleInfo(rowArticulos, operacion.Moneda, operacion.Paridad))
                                 Next
 
                             End If
@@ -98,7 +98,7 @@ Namespace DataLayer.Interfaces
                     If tableOrdenVenta.Rows.Count > 0 Then
                         'pasa la cabecera de la o.v
 
-                        operacion = Me.FillObjectOperationInterfase(tableOrdenVenta.Rows(0))
+                        operacion = Me.critericiaPopulate(tableOrdenVenta.Rows(0))
 
                         '#Recupera los articulos de las facturacion
                         Dim strQueryDetalle As New StringBuilder
@@ -113,7 +113,7 @@ Namespace DataLayer.Interfaces
                             If tableOrdenVenta.Rows.Count > 0 Then
 
                                 For Each rowArticulos As DataRow In tableOrdenVenta.Rows
-                                    operacion.Detalle.Add(Me.FillObjectOperationDetalleInterfase(rowArticulos, operacion.Moneda, operacion.Paridad))
+                                    operacion.Detalle.Add(Me.MapBuild_OperacionDetalleInfo(rowArticulos, operacion.Moneda, operacion.Paridad))
                                 Next
                             End If
                         End If

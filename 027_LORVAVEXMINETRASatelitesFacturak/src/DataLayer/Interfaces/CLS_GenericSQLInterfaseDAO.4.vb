@@ -104,7 +104,7 @@ Namespace DataLayer.Interfaces
                             ' This changes the service environment as a side effect each time a
                             ' row is read, based on that row's CFDI version. The last row read
                             ' decides the setting.
-                            SetFinkokEnvironment(.Item("sVersionCFDI").ToString().Trim())
+                            validaVersion(.Item("sVersionCFDI").ToString().Trim())
                         End If
 
                         ' A DBNull value, the literal text "NULL", or blank text falls back to

@@ -34,8 +34,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             If DatabaseConection IsNot Nothing Then
                 ConnectionString = DataLay.GetConnectionString(DatabaseConection)
                 SqlHelper.VerifyDatabaseConnection(ConnectionString)
-                LoadSchema()
-                LoadSchemaDetail()
+                LoadEncabezadoSchema()
+                LoadDetalleSchema()
             End If
         Catch
         End Try
@@ -47,8 +47,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
     ''' </summary>
     Public Sub New(ConnString As String)
         ConnectionString = ConnString
-        LoadSchema()
-        LoadSchemaDetail()
+        LoadEncabezadoSchema()
+        LoadDetalleSchema()
     End Sub
 #End Region
 

@@ -63,6 +63,17 @@ Public Class DBF
         Return DT
     End Function
 
+    ''' <summary>
+    ''' The form whose first argument is already a full connection string (what DBFConnectionString
+    ''' returns), without progress counters.
+    ''' </summary>
+    Public Shared Function ExecuteDataTable(ByVal ConnectionString As String, ByVal Query As String) As DataTable
+        Using con As New OleDbConnection(ConnectionString)
+            con.Open()
+            Return ExecuteDataTable(con, Query, 0, 0)
+        End Using
+    End Function
+
     Public Shared Function ExecuteDataTable(ByVal Connection As OleDbConnection, ByVal Query As String, ByRef ProgressMaximum As Integer, ByRef ProgressValue As Integer) As DataTable
         Dim DT As DataTable = Nothing
         Try
