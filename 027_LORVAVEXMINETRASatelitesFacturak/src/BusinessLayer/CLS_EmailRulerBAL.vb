@@ -2,7 +2,6 @@ Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.EVRERA.GLOBAL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 
@@ -47,7 +46,7 @@ Namespace BusinessLayer
         ''' <summary>The rules of one operation type with their conditions, in the order they were written.</summary>
         Public Function GetRules(ByVal OperationType As Integer) As List(Of CLS_EmailRulersInfo)
             Dim rules As New List(Of CLS_EmailRulersInfo)
-            Dim oMaestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
+            Dim oMaestra As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim headerTable As String = oMaestra.GetHeaderTableName(BookName)
             Dim detailTable As String = oMaestra.GetDetailTableName(BookName)
             If String.IsNullOrEmpty(headerTable) OrElse String.IsNullOrEmpty(detailTable) Then Return rules

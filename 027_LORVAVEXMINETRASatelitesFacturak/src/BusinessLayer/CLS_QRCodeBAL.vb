@@ -15,8 +15,8 @@ Namespace BusinessLayer
 
         Private dq As New CLS_QRCodeDAO
 
-        Public Sub AlterTableFieldQRCode()
-            dq.AlterTableFieldQRCode()
+        Public Shared Sub AlterTableFieldQRCode()
+            Call New CLS_QRCodeDAO().AlterTableFieldQRCode()
         End Sub
 
         Public Overloads Function DeleteQRCode(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As Integer
