@@ -476,7 +476,7 @@ Partial Public Class CLS_CertificadoDAO
             ' below runs on the system connection string.
             Dim headerBookName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {
                 .ConnectionString = ConnectionString
-            }.BookName(BookName)
+            }.GetHeaderTableName(BookName)
 
             Dim sql As System.Text.StringBuilder = New System.Text.StringBuilder
 

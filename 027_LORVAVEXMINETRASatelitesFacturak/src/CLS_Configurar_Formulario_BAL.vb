@@ -106,7 +106,7 @@ Public Class CLS_Configurar_Formulario_BAL
                 .Name = CLS_Configurar_Formulario_BAL.BookName
                 .Description = Book_Discription
                 .IsForModule = True
-                .ModuleName = LORVAVEX.MINETRA.Satellits.CLS_Satelite.SateliteAlias
+                .ModuleName = ModuleInformation.Facturak
                 ' The book is described with status Disables. No other status is set here.
                 .Status = CoreFoundation.eBook.EntityObjects.CLS_BookInfo.eStatus.Disables
             End With

@@ -87,7 +87,7 @@ Public Class ClS_EstatusPagadoDAL
                     ' and Id as 0.
                     If Not IsDBNull(Row(ClS_EstatusPagadoInfo.DataBaseFieldNames.Descripcion)) Then .Descripcion = CStr(Row(ClS_EstatusPagadoInfo.DataBaseFieldNames.Descripcion))
                     If Not IsDBNull(Row(ClS_EstatusPagadoInfo.DataBaseFieldNames.Nombre)) Then .Nombre = CStr(Row(ClS_EstatusPagadoInfo.DataBaseFieldNames.Nombre))
-                    If Not IsDBNull(Row(System.RecFieldNames.Id)) Then .Id = CInt(Row(System.RecFieldNames.Id))
+                    If Not IsDBNull(Row(ClS_EstatusPagadoInfo.DataBaseFieldNames.Id)) Then .Id = CInt(Row(ClS_EstatusPagadoInfo.DataBaseFieldNames.Id))
                 End With
                 Return oentity
             End If

@@ -252,7 +252,7 @@ Namespace Data
 
                 End If
 
-                If Me.MySQLTableExists(TableData) Then
+                If ExisteTabla(TableData, ConnectionString) Then
                     HeaderTable = Global.p.a(917101501)
                 Else
                     HeaderTable = Global.p.a(917101486)

@@ -246,6 +246,9 @@ Namespace Entity
             End Set
         End Property
 
+        ''' <summary>Whether the fuel account statements are imported (Guardata's default: no).</summary>
+        Public Property EstadoDeCuentaCombustible As Boolean
+
 
         ''' <summary>
         ''' Column names for these settings. Several differ from their property names: Id is
