@@ -42,20 +42,9 @@ Namespace BusinessLayer
             Return New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetId(CLS_TipoOperacionDAO.m_BookNamePrefix)
         End Function
 
-        ''' <summary>The help that lists the active operation types (created once; 0 while their book does not exist).</summary>
+        ''' <summary>The help that lists the operation types (created once; 0 while their book does not exist).</summary>
         Public Function GetOrCreateTipoOperacionHelp() As Integer
-            Dim BookId As Integer = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetId(CLS_TipoOperacionDAO.m_BookNamePrefix)
-            If BookId <= 0 Then Return 0
-            Dim Help As New CoreFoundation.eBook.BusinessLayer.CLS_HELP
-            Dim HelpInfo As New CoreFoundation.eBook.EntityObjects.CLS_TabEstInfo With {.Description = "Ayuda de " & CLS_TipoOperacionDAO.m_BookNamePrefix}
-            Dim Found = Help.FindBy(HelpInfo)
-            If Found IsNot Nothing AndAlso Found.Count > 0 Then Return Found(0).Id
-            Dim Table As String = New CLS_MAESTRA().GetHeaderTableName(CLS_TipoOperacionDAO.m_BookNamePrefix)
-            HelpInfo.Field1 = "Descripcion"
-            HelpInfo.Header1 = "TipoOperacion"
-            HelpInfo.Code = String.Format("select Id, Descripcion from {0} where status = 1", Table)
-            HelpInfo.TableName = Table
-            Return Help.Insert(HelpInfo)
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.GetOrCreateHelp(CLS_TipoOperacionDAO.m_BookNamePrefix, "Ayuda de " & CLS_TipoOperacionDAO.m_BookNamePrefix, "Id", "Descripcion")
         End Function
 
     End Class

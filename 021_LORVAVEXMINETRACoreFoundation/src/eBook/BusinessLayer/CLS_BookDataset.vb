@@ -183,6 +183,8 @@ Namespace eBook.BusinessLayer
         Public Enum eBookTypes
             Regular
             Nomina
+            ''' <summary>A plain book of records, as the satellites name a regular one.</summary>
+            Recordset = Regular
         End Enum
 
         Public Enum ProcedureName
