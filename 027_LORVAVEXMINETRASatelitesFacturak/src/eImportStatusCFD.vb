@@ -4,4 +4,6 @@
 Public Enum eImportStatusCFD As Integer
     Pendientes = 0
     ConError = 1
+    ''' <summary>No status filter: the data class reads the rows of every status.</summary>
+    Unknown = -1
 End Enum

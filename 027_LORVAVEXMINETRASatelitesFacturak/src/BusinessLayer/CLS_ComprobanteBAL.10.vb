@@ -139,7 +139,7 @@ Namespace BusinessLayer
                 End If
 
 
-                ComprobanteRow.Item(lc_textLetraTotal) = NumeroALetra(ComprobanteInfo.Total)
+                ComprobanteRow.Item(lc_textLetraTotal) = CoreFoundation.eBook.BusinessLayer.Functions.NumeroALetra(ComprobanteInfo.Total)
 
                 dtComprobante.Rows.Add(ComprobanteRow)
 
@@ -428,7 +428,7 @@ Namespace BusinessLayer
                 Dim dtEnc As DataTable
                 Dim dtDocumento As DataTable
                 Dim dtDet As DataTable
-                Dim CompaniaBAL As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL
+                Dim CompaniaBAL As New Global.LORVAVEX.MINETRA.Satelites.Facturak.CLS_CompaniaBAL
                 Dim SerieBAL As New CLS_SerieBAL
                 Dim TipoComprobanteBAL As New CLS_TipoComprobanteBAL
                 Dim TipoComprobanteInfo As CLS_TipoComprobanteInfo

@@ -15,7 +15,13 @@ Namespace BusinessLayer
 
     Partial Public Class CLS_ComprobanteBAL
         ' The texts this piece reads by name, from the assembly's resources.
-        Private Shared ReadOnly Resources As Global.System.Resources.ResourceManager = My.Resources.ResourceManager
+        ' The values after the name fill the text's placeholders (a text the resources lack is its name).
+        Private NotInheritable Class Resources
+            Public Shared Function GetString(ByVal Name As String, ParamArray Args() As Object) As String
+                Dim Text As String = If(My.Resources.ResourceManager.GetString(Name), Name)
+                Return If(Args.Length = 0, Text, String.Format(Text, Args))
+            End Function
+        End Class
 
 #Region "Methods"
 

@@ -21,6 +21,15 @@ Public Class CLS_FilesGenericDAO
 
     Inherits CLS_GenericSQLInterfaseDAO
 
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    ''' <summary>The form its callers use: the reader on the given connection.</summary>
+    Public Sub New(ByVal ConnString As String)
+        MyBase.New(ConnString)
+    End Sub
+
     ''' <summary>
     ''' Imports every header file in the input directory together with its "_DT" item file and, if
     ''' present, its "_DTCCE" foreign-trade file. Failures are isolated per file: each failing file

@@ -38,6 +38,13 @@ Namespace DataLayer.Interfaces
             ProgressTable.Rows.Add(ProgressTable.NewRow)
         End Sub
 
+        ''' <summary>The form the business class uses before a direction is known: the schema in memory, no adapter.</summary>
+        Public Sub New()
+            Call InitDAOClass()
+            Me.ProgressTable = New ProgressTableDataTable
+            ProgressTable.Rows.Add(ProgressTable.NewRow)
+        End Sub
+
         Public Sub New(ByVal CFDDirection As CLS_ComprobanteInfo.eCFDDirection, ByVal IsWs As Boolean)
             ' Neither argument is used here; this overload builds the schema in memory and creates
             ' no adapter, so Update and UpdateOnly need an instance made by one of the other

@@ -526,7 +526,7 @@ Namespace BusinessLayer.AssemblyStructures
                     Dim MenuOperacionId As Integer = menuBAL.CreateMenuItem(NewId, "Operacion", "", _AssemblyName)
 
                     '---sub menu Diaria.
-                    Dim ValCFDBAL As New CLS_IntegradorConfigBAL
+                    Dim ValCFDBAL As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_IntegradorConfigBAL
                     ' INTEGRADOR options take an integrator id instead of an executable and its
                     ' arguments.
                     Dim Id_Proveedores As Integer = ValCFDBAL.GetId("eIntegradorProveedores")
@@ -637,8 +637,8 @@ Namespace BusinessLayer.AssemblyStructures
         Private Sub ValInterna()
             Try
 
-                Dim objAccesoDatos As New CLS_ProceduresDbBAL
-                Dim objParam As New CLS_ProgramParametersBAL
+                Dim objAccesoDatos As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_ProceduresDbBAL
+                Dim objParam As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_ProgramParametersBAL
 
                 Dim ProcedimientosBusquedaObject As New CLS_ProceduresDbInfo
                 Dim ListParamBusquedaProcedimiento As New List(Of CLS_ProgramParametersInfo)
