@@ -102,7 +102,7 @@ Partial Public Class CLS_OperacionBAL
                         ' empty list rather than Nothing. The source Mercancias and
                         ' DescripcionesEspecificas must not be Nothing, or For Each throws.
                         _comercioExterior.Mercancias = New List(Of CFDLib.Entities.ComercioExteriorConstruccion.CLS_Mercancia)
-                        For Each _mercancia As Entity.CLS_Mercancia In _complemento.Mercancias
+                        For Each _mercancia As CLS_Mercancia In _complemento.Mercancias
                             Dim _merc As New CFDLib.Entities.ComercioExteriorConstruccion.CLS_Mercancia
                             _merc.NoIdentificacion = _mercancia.NoIdentificacion
                             _merc.FraccionArancelaria = _mercancia.FraccionArancelaria

@@ -126,7 +126,7 @@ Partial Public Class CLS_OperacionDAO
 
 
             'INSERT PARA LAS MERCANCIAS
-            For Each mercancia As Entity.CLS_Mercancia In OperacionInfo.CCE(0).Mercancias
+            For Each mercancia As CLS_Mercancia In OperacionInfo.CCE(0).Mercancias
                 data = New List(Of CLS_FieldValues)
                 Dim merca As CLS_Mercancia = mercancia
                 ' Goods link to the complement through OPERACION_ID, which holds the complement id

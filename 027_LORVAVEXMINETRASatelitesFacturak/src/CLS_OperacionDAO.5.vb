@@ -79,7 +79,7 @@ Partial Public Class CLS_OperacionDAO
             ' each good, so after adding the third good (sec = 2) its row is Select(...)(2). This
             ' relies on the rows coming back in insertion order.
             Dim sec As Integer = 0
-            For Each oCCEMerc As Entity.CLS_Mercancia In OperacionInfo.CCE(0).Mercancias
+            For Each oCCEMerc As CLS_Mercancia In OperacionInfo.CCE(0).Mercancias
                 ' A new book is created for each good so that it holds the goods saved earlier
                 ' plus the one being added.
                 gb = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(CLS_MercanciaBAL.BookName, String.Format("Master_Id = {0}", intComercio))

@@ -54,6 +54,7 @@ Public Class CLS_ProductoBAL
 
        Public Function SaveToFillCatalog(ByVal Productos As List(Of CLS_OperacionDetalleInfo)) As Integer
            Dim retValue As Integer
+           m_ProductoDAL = New CLS_ProductoDAO
            Dim oProducto As CLS_OperacionDetalleInfo
            For Each item As CLS_OperacionDetalleInfo In Productos
                oProducto = item
@@ -71,7 +72,7 @@ Public Class CLS_ProductoBAL
                    ' A blank Codigo takes the Identificacion value. A Codigo of Nothing makes
                    ' Trim throw.
                    oProducto.Codigo = IIf(oProducto.Codigo.Trim = String.Empty, oProducto.Identificacion, oProducto.Codigo)
-                   retValue = Me.m_ProductDAL.Insert(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo With {.Code = oProducto.Identificacion, .MeasureUnit = oProducto.Unidades, .Name = oProducto.Descripcion, .Price = oProducto.ValorUnitario, .ClaveProdServ = oProducto.ClaveProdServ, .ClaveUnidad = oProducto.ClaveUnidad, .Descuento = oProducto.DescuentoImporte})
+                   retValue = Me.m_ProductoDAL.Insert(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo With {.Code = oProducto.Identificacion, .MeasureUnit = oProducto.Unidades, .Name = oProducto.Descripcion, .Price = oProducto.ValorUnitario, .ClaveProdServ = oProducto.ClaveProdServ, .ClaveUnidad = oProducto.ClaveUnidad, .Descuento = oProducto.DescuentoImporte})
                    LORVAVEX.EVRERA.BusinessLayer.CLS_EventLog.WriteToEventLog("Error al insertar producto identificación: " & oProducto.Identificacion & " " & CStr(retValue), "Importar CFDI", EventLogEntryType.Information, "Facturación")
                End If
            Next
@@ -259,10 +260,18 @@ End Class
 
 Public Class CLS_ProductoDAO
 	Inherits CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ProductDAO
-    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-    Private Const ConnectionString As String = "ConnectionString"
-    Private Const GetEntityObject As String = "GetEntityObject"
-    Private Const Insert As String = "Insert"
+    ' The record forms this class and CLS_ProductoBAL call, on the engine's book records.
+    Public Overloads Function Insert(ByVal Product As CLS_ProductInfo) As Integer
+        Return InsertRecord(Product)
+    End Function
+
+    Public Overloads Function Update(ByVal Product As CLS_ProductInfo) As Integer
+        Return UpdateRecord(Product)
+    End Function
+
+    Public Overloads Function GetEntityObject(ByVal Row As DataRow) As CLS_ProductInfo
+        Return FromRow(Row)
+    End Function
 
 	Public Overloads Shared Function GetProductosHelp() As Integer
 		Try

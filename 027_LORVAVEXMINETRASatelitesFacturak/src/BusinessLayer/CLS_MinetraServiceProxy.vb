@@ -34,7 +34,7 @@ Public Class CLS_MinetraServiceProxy
 
         Try
 
-            Using minetraToolService As New MinetraMxToolService.Service1
+            Using minetraToolService As New MinetraToolService.Service1
                 Dim dataResult As String = minetraToolService.HelloWorld
                 strResult = dataResult
                 Return strResult
@@ -66,7 +66,7 @@ Public Class CLS_MinetraServiceProxy
 
         Try
 
-            Using minetraToolService As New MinetraMxToolService.Service1
+            Using minetraToolService As New MinetraToolService.Service1
                 If Not String.IsNullOrEmpty(minetraToolService.HelloWorld) Then
                     ActiveService = eActiveService.Minetra_Com_Mx
                     Return ActiveService

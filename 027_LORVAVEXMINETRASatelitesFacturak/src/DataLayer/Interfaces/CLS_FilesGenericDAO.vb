@@ -895,9 +895,9 @@ Public Class CLS_FilesGenericDAO
                                                         .TipoCambioUSD = If(Not String.IsNullOrEmpty(DetailVariableArray(12).Trim()), Convert.ToDecimal(DetailVariableArray(12).Trim()), 0)
                                                         .TotalUSD = If(Not String.IsNullOrEmpty(DetailVariableArray(13).Trim()), Convert.ToDecimal(DetailVariableArray(13).Trim()), 0)
 
-                                                        .Emisor = New Entity.CLS_Emisor
+                                                        .Emisor = New CLS_Emisor
                                                         .Emisor.Curp = DetailVariableArray(14).Trim()
-                                                        .Emisor.Domicilio = New Entity.CLS_DomicilioEmisor
+                                                        .Emisor.Domicilio = New CLS_Domicilio
                                                         .Emisor.Domicilio.Calle = DetailVariableArray(15).Trim()
                                                         .Emisor.Domicilio.NumeroExterior = DetailVariableArray(16).Trim()
                                                         .Emisor.Domicilio.NumeroInterior = DetailVariableArray(17).Trim()
@@ -909,14 +909,14 @@ Public Class CLS_FilesGenericDAO
                                                         .Emisor.Domicilio.Pais = DetailVariableArray(23).Trim()
                                                         .Emisor.Domicilio.CodigoPostal = DetailVariableArray(24).Trim()
 
-                                                        .Propietario = New Entity.CLS_Propietario
+                                                        .Propietario = New CLS_Propietario
                                                         .Propietario.NumRegIdTrib = DetailVariableArray(25).Trim()
                                                         .Propietario.ResidenciaFiscal = DetailVariableArray(26).Trim()
 
-                                                        .Receptor = New Entity.CLS_Receptor
+                                                        .Receptor = New CLS_Receptor
                                                         .Receptor.Curp = DetailVariableArray(27).Trim()
                                                         .Receptor.NumRegIdTrib = DetailVariableArray(28).Trim()
-                                                        .Receptor.Domicilio = New Entity.CLS_DomicilioReceptor
+                                                        .Receptor.Domicilio = New CLS_Domicilio
                                                         .Receptor.Domicilio.Calle = DetailVariableArray(29).Trim()
                                                         .Receptor.Domicilio.NumeroExterior = DetailVariableArray(30).Trim()
                                                         .Receptor.Domicilio.NumeroInterior = DetailVariableArray(31).Trim()
@@ -933,7 +933,7 @@ Public Class CLS_FilesGenericDAO
                                                         .Destinatario.Rfc = DetailVariableArray(40).Trim()
                                                         .Destinatario.Curp = DetailVariableArray(41).Trim()
                                                         .Destinatario.Nombre = DetailVariableArray(42).Trim()
-                                                        .Destinatario.Domicilio = New Entity.CLS_DomicilioDestinatario
+                                                        .Destinatario.Domicilio = New CLS_Domicilio
                                                         .Destinatario.Domicilio.Calle = DetailVariableArray(43).Trim()
                                                         .Destinatario.Domicilio.NumeroExterior = DetailVariableArray(44).Trim()
                                                         .Destinatario.Domicilio.NumeroInterior = DetailVariableArray(45).Trim()
@@ -945,8 +945,8 @@ Public Class CLS_FilesGenericDAO
                                                         .Destinatario.Domicilio.Pais = DetailVariableArray(51).Trim()
                                                         .Destinatario.Domicilio.CodigoPostal = DetailVariableArray(52).Trim()
 
-                                                        .Mercancias = New List(Of Entity.CLS_Mercancia)
-                                                        Dim mercancia As Entity.CLS_Mercancia
+                                                        .Mercancias = New List(Of CLS_Mercancia)
+                                                        Dim mercancia As CLS_Mercancia
                                                         ' Goods start at index 55 and each block is 12
                                                         ' fields wide, of which the first ten are read: 55,
                                                         ' 67, 79 and so on. The loop only checks that the
@@ -954,7 +954,7 @@ Public Class CLS_FilesGenericDAO
                                                         ' block throws.
                                                         Dim indexIncial As Integer = 55
                                                         Do While DetailVariableArray.Count() >= indexIncial + 1
-                                                            mercancia = New Entity.CLS_Mercancia
+                                                            mercancia = New CLS_Mercancia
                                                             mercancia.NoIdentificacion = DetailVariableArray(indexIncial).Trim()
                                                             mercancia.FraccionArancelaria = DetailVariableArray(indexIncial + 1).Trim()
                                                             ' IIf returns Object. The text, or 0 when the text

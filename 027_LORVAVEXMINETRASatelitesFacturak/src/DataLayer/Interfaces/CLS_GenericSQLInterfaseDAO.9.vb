@@ -247,7 +247,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     sScript.Append("'0'")
                     sScript.Append(")")
 
-                    Dim Merc As Entity.CLS_Mercancia
+                    Dim Merc As Global.LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia
                     ' Mercancias must not be Nothing, because For Each over Nothing throws. An
                     ' empty collection yields the header row alone. Each goods row follows the
                     ' previous row directly with no separator, so one header and two goods give

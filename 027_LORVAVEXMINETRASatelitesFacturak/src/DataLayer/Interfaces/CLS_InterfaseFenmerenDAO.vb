@@ -334,9 +334,9 @@ Public Partial Class CLS_InterfaseFenmerenDAO
                                                             .TipoCambioUSD = IIf(Not String.IsNullOrEmpty(det(11).Trim), Convert.ToDecimal(det(11).Trim), 0)
                                                             .TotalUSD = IIf(Not String.IsNullOrEmpty(det(12).Trim), Convert.ToDecimal(det(12).Trim), 0)
 
-                                                            .Emisor = New Entity.CLS_Emisor()
+                                                            .Emisor = New CLS_Emisor()
                                                             .Emisor.Curp = det(13).Trim
-                                                            .Receptor = New Entity.CLS_Receptor()
+                                                            .Receptor = New CLS_Receptor()
                                                             .Receptor.Curp = det(14).Trim
                                                             .Receptor.NumRegIdTrib = det(15).Trim
 
@@ -346,7 +346,7 @@ Public Partial Class CLS_InterfaseFenmerenDAO
                                                             .Destinatario.Curp = det(18).Trim
                                                             .Destinatario.Nombre = det(19).Trim
 
-                                                            .Destinatario.Domicilio = New Entity.CLS_DomicilioDestinatario()
+                                                            .Destinatario.Domicilio = New CLS_Domicilio()
                                                             .Destinatario.Domicilio.Calle = det(20).Trim
                                                             .Destinatario.Domicilio.NumeroExterior = det(21).Trim
                                                             .Destinatario.Domicilio.NumeroInterior = det(22).Trim
@@ -358,14 +358,14 @@ Public Partial Class CLS_InterfaseFenmerenDAO
                                                             .Destinatario.Domicilio.Pais = det(28).Trim
                                                             .Destinatario.Domicilio.CodigoPostal = det(29).Trim
 
-                                                            .Mercancias = New List(Of Entity.CLS_Mercancia)
+                                                            .Mercancias = New List(Of CLS_Mercancia)
                                                             ' Merchandise blocks start at field 32 and are 12
                                                             ' fields wide: the first covers 32–43, the next
                                                             ' 44–55. Only offsets 0, 1, 5, 8 and 9 of each block
                                                             ' are read. Fields 30 and 31 are not used.
                                                             Dim i As Integer = 32
                                                             While det.Count() >= i + (1)
-                                                                Dim mercancia = New Entity.CLS_Mercancia
+                                                                Dim mercancia = New CLS_Mercancia
                                                                 mercancia.NoIdentificacion = det(i).Trim
                                                                 mercancia.FraccionArancelaria = det(i + 1).Trim
                                                                 ' The customs quantity, unit and unit value are
