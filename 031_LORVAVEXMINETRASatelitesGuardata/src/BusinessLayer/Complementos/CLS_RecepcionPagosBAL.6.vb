@@ -33,7 +33,7 @@ Partial Public Class CLS_RecepcionPagosBAL
         Dim CfdioXML As New CLS_IoXMLBAL
         ' The DataSet is built from comprobante.CFDXML after these two calls, so they must run
         ' first for their changes to reach the parsed tables.
-        CfdioXML.RemoveAddendaNode(comprobante)
+        Call (New Facturak.BusinessLayer.CLS_AddendaBAL).RemoveAddendaNode(comprobante)
         CfdioXML.ConservarPagos(comprobante)
         '-- Creando dataset de la cadena xml
         Dim stx As IO.StringReader = New IO.StringReader(comprobante.CFDXML)
