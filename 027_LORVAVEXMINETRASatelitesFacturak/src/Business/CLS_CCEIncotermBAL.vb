@@ -239,7 +239,7 @@ Namespace Business
         ''' </summary>
         Sub GetOrCreateCCEIncotermAyuda()
             Dim objBook As New CLS_Book
-            Dim book As CLS_Book = objBook.GetBook(CLS_ComercioExteriorBAL.BookName)
+            Dim book As CLS_BookInfo = objBook.GetBook(CLS_ComercioExteriorBAL.BookName)
             If book Is Nothing Then
                 Exit Sub
             End If

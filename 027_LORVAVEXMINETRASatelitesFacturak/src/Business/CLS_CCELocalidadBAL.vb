@@ -258,7 +258,7 @@ Namespace Business
         ''' </summary>
         Sub GetOrCreateCCELocalidadAyuda()
             Dim objBook As New CLS_Book
-            Dim book As CLS_Book = objBook.GetBook(CLS_ComercioExteriorBAL.BookName)
+            Dim book As CLS_BookInfo = objBook.GetBook(CLS_ComercioExteriorBAL.BookName)
             If book Is Nothing Then
                 Exit Sub
             End If

@@ -9,6 +9,9 @@ namespace CFDLib.Entities.Cfd33
     /// </summary>
     public class Comprobante
     {
+        /// <summary>The version this model writes (Version of a CFDI 3.3).</summary>
+        public const string VersionCfdi33 = "3.3";
+
         private string _version;
         private string _serie;
         private string _folio;
