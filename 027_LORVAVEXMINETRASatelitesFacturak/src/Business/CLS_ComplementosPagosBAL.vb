@@ -342,7 +342,7 @@ Namespace Business
                 End If
 
                 'Obtener Informacion de la Empresa             
-                Dim EmisorInfo As CLS_CompaniaInfo = (New CLS_CompaniaBAL With {.ConnectionString = ConnectionString}).GetCompaniaInfo()
+                Dim EmisorInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = (New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = ConnectionString}).GetCompaniaInfo()
                 ' The company record is required because Convert2Comprobante33 takes the emisor
                 ' RFC and name from it.
                 If EmisorInfo Is Nothing Then
