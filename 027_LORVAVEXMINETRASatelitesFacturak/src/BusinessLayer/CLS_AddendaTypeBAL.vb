@@ -20,6 +20,11 @@ Namespace BusinessLayer
                 ("description", "description", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
         End Function
 
+        ''' <summary>The help that lists the addenda types (created once; 0 while their book does not exist).</summary>
+        Public Shared Function GetAddendaTypeHelpConfiguration() As Integer
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.GetOrCreateHelp(CLS_AddendaTypeDAO.BookName, "Ayuda de tipos de addenda", "code", "description")
+        End Function
+
     End Class
 
 End Namespace
