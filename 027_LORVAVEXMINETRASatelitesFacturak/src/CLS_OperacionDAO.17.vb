@@ -42,7 +42,7 @@ Partial Public Class CLS_OperacionDAO
             Dim FilterBySerie As Boolean = False
             ' The series filter applies only when the user-series book has a header table and the
             ' user has at least one series. Otherwise every series is listed.
-            If Not String.IsNullOrEmpty(DAOOper.GetHeaderTableName(CLS_UserSerieInfo.BookName)) Then
+            If Not String.IsNullOrEmpty(DAOOper.GetHeaderTableName(DataLayer.CLS_UserSerieDAO.m_BookNamePrefix)) Then
                 Dim UserSerieBAL As New BusinessLayer.CLS_UserSerieBAL With {
                     .ConnectionString = ConnectionString
                 }
@@ -145,7 +145,7 @@ Partial Public Class CLS_OperacionDAO
             End If
 
             Dim FilterBySerie As Boolean = False
-            If Not String.IsNullOrEmpty(DAOOper.GetHeaderTableName(CLS_UserSerieInfo.BookName)) Then
+            If Not String.IsNullOrEmpty(DAOOper.GetHeaderTableName(DataLayer.CLS_UserSerieDAO.m_BookNamePrefix)) Then
                 Dim UserSerieBAL As New BusinessLayer.CLS_UserSerieBAL With {
                     .ConnectionString = ConnectionString
                 }

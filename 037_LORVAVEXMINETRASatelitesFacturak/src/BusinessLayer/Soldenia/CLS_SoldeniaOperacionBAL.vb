@@ -264,7 +264,7 @@ Namespace BusinessLayer.Soldenia
                             ComprobanteInfo.OperationId = OperacionInfo.Id
 
                             Dim bllComprobante As New CLS_ComprobanteBAL
-                            rstComprobante = bllComprobante.Save(ComprobanteInfo, Nothing)
+                            rstComprobante = bllComprobante.Save(ComprobanteInfo, DateTime.MinValue)
                             ' The folio is advanced and the operation marked as generated only
                             ' after the voucher row is saved with a positive result. If the save
                             ' fails, the method throws before either step, so the folio is not
