@@ -48,7 +48,7 @@ Public Class CLS_BaseDataObject
 
     End Function
 
-    Function ExecuteScalar(ByVal CommandText As String, ByVal ParamNames As String(), ByVal ParamValues As Object()) As Object
+    Function ExecuteScalar(ByVal CommandText As String, Optional ByVal ParamNames As String() = Nothing, Optional ByVal ParamValues As Object() = Nothing) As Object
         ExecuteScalar = Nothing
 
         Dim con As SqlClient.SqlConnection
