@@ -263,7 +263,7 @@ Namespace BusinessLayer.Interfaces
                     If m_ComprobanteInfo.Version <> "2.2" Then
                         Dim oSerieBAL As New CLS_SerieBAL
                         Dim m_SerieInfo As New CLS_SerieInfo
-                        If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitido Then
+                        If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                             m_SerieInfo = oSerieBAL.GetSeriesBySerie(m_ComprobanteInfo.FolioSeries)
                         Else
                             ' Invoices that are not emitted are always formatted with the series
@@ -308,7 +308,7 @@ Namespace BusinessLayer.Interfaces
 
                             ' Only emitted invoices with missing values are saved before the
                             ' report is rendered. Received invoices are never saved here.
-                            If ms_CFDBAL.FaltanValoresEnComprobante(m_ComprobanteInfo) AndAlso CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitido Then
+                            If ms_CFDBAL.FaltanValoresEnComprobante(m_ComprobanteInfo) AndAlso CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                                 ms_CFDBAL.Save(m_ComprobanteInfo, Date.MinValue)
                             End If
                             rpt.Load(strRptFile)
