@@ -37,6 +37,16 @@ Namespace BusinessLayer
                 ("Tipo_CFD", "Tipo_CFD", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False)})
         End Function
 
+        ''' <summary>The book a field bound to the operation types takes its values from: their book.</summary>
+        Public Function GetBinding(ByVal BindingField As String, ByVal Description As String) As Integer
+            Return New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetId(CLS_TipoOperacionDAO.m_BookNamePrefix)
+        End Function
+
+        ''' <summary>The help that lists the operation types (created once; 0 while their book does not exist).</summary>
+        Public Function GetOrCreateTipoOperacionHelp() As Integer
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.GetOrCreateHelp(CLS_TipoOperacionDAO.m_BookNamePrefix, "Ayuda de " & CLS_TipoOperacionDAO.m_BookNamePrefix, "Id", "Descripcion")
+        End Function
+
     End Class
 
 End Namespace

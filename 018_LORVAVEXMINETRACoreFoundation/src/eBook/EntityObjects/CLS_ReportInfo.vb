@@ -49,6 +49,7 @@ Public Class CLS_ReportInfo
         SqlStatement
         Standard
         Table
+        Facturacion
         ''' <summary>Guardata's names: a report laid out by a Crystal Reports file kept with it; the script,
         ''' stored-procedure, CTE and horizontal (pivoted) reports; a report without a kind of its own is a user's.</summary>
         Crystal

@@ -57,6 +57,8 @@ Namespace eBook.EntityObjects.Facturak
             CFDI_4_0 = Version_4_0_CFDI_PAC_2022
             CFDI_V4 = Version_4_0_CFDI_PAC_2022
             Ver40 = Version_4_0_CFDI_PAC_2022
+            VERSION_33 = Version_3_3_CFDI_PAC_2017
+            CFDI_40 = Version_4_0_CFDI_PAC_2022
         End Enum
 
         Public Enum ePSECFDI
@@ -96,6 +98,10 @@ Namespace eBook.EntityObjects.Facturak
             CFDI_Grupo_DECICO = 23
             CFDI_Profesional_MisCuentas = 24
             CFDI_ServiciosAdmonCFD = 25
+            SF = SolucionFactible
+            EcomercioDigital = ComercioDigital
+            ePlanning = 26
+            FacturacionModerna = 27
         End Enum
 
         Public Enum eTipoClientePago
