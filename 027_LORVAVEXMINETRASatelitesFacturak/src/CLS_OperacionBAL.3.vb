@@ -592,7 +592,7 @@ Partial Public Class CLS_OperacionBAL
                         End Try
 
                         'Si es ingreso genera el pago inmediato
-                        If OperacionInfo.TipoComprobante.TipoCfd = CLS_TiposComprobanteInfo.TypeCFD.Ingreso AndAlso OperacionInfo.GenPago Then
+                        If OperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Ingreso AndAlso OperacionInfo.GenPago Then
                             Dim RecepcionPagosBAL As New CLS_RecepcionPagosBAL
                             Dim NewPago As CLS_Pago = RecepcionPagosBAL.InsPagoInmediato(OperacionInfo)
                             Dim PagosColl As New List(Of CLS_Pago) From {NewPago}

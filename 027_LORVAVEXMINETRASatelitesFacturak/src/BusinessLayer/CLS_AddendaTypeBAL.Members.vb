@@ -23,6 +23,11 @@ Namespace BusinessLayer
             Next
         End Sub
 
+        ''' <summary>The addenda type with that id, or Nothing.</summary>
+        Public Function GetAddendaType(ByVal Id As Integer) As CLS_AddendaTypeInfo
+            Return dq.GetEntityObject(Id)
+        End Function
+
     End Class
 
     Partial Class CLS_SucursalBAL
