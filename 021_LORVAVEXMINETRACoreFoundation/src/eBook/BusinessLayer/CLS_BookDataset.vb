@@ -90,20 +90,6 @@ Namespace eBook.BusinessLayer
         ''' Writes the changes of both tables: new, changed and removed documents and lines. Returns
         ''' the number of rows written.
         ''' </summary>
-        ''' <summary>As Update, in the caller's transaction (the one given at creation when this is Nothing).</summary>
-        Public Function Update(ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer
-            Dim Previous As CLS_SqlCommandWithTransaction = CallerTransaction
-            CallerTransaction = Transaction
-            Try
-                Return Update()
-            Finally
-                CallerTransaction = Previous
-            End Try
-        End Function
-
-        ''' <summary>The transaction Update(Transaction) runs in, over the one given at creation.</summary>
-        Private CallerTransaction As CLS_SqlCommandWithTransaction
-
         Public Function Update() As Integer
             Dim Written As Integer = 0
             Dim NumberOfGuid As New Dictionary(Of Integer, Integer)
@@ -233,7 +219,6 @@ Namespace eBook.BusinessLayer
             HeaderTable = Query(String.Format("EXEC [{0}]", Procedure.ToString()))
         End Sub
         Private Function Run(ByVal Sql As String, ByVal ParamArray Values As Object()) As Object
-            Dim Transact As CLS_SqlCommandWithTransaction = If(CallerTransaction, Me.Transact)
             If Transact Is Nothing Then Return Common.DataLayer.ModDataHelper.GetValue(ConnectionString, Sql, Values)
             Using Command As New SqlCommand(Sql, Transact.Connection, Transact.Transaction)
                 AddParameters(Command, Values)
@@ -242,7 +227,6 @@ Namespace eBook.BusinessLayer
         End Function
 
         Private Function Query(ByVal Sql As String) As DataTable
-            Dim Transact As CLS_SqlCommandWithTransaction = If(CallerTransaction, Me.Transact)
             If Transact Is Nothing Then Return Common.DataLayer.ModDataHelper.GetTable(ConnectionString, Sql)
             Using Command As New SqlCommand(Sql, Transact.Connection, Transact.Transaction), Adapter As New SqlDataAdapter(Command)
                 Dim Result As New DataTable
