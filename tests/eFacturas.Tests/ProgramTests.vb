@@ -51,8 +51,8 @@ Public Class ProgramTests
             LORVAVEX.EVRERA.GLOBAL.CONFIG = Config
             LORVAVEX.EVRERA.GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin")
             Dim Product As String = New BusinessLayer.AssemblyStructures.CLS_eFacturacion().GetAssemblyName()
-            Using Connection As New Data.SqlClient.SqlConnection(Config.EstuderConnectionString),
-                  Insert As New Data.SqlClient.SqlCommand("INSERT INTO Satelites (ProgramCode, SerialKey, IsActive, ExpirationDate) VALUES (@Code, '', 1, @Expired)", Connection)
+            Using Connection As New System.Data.SqlClient.SqlConnection(Config.EstuderConnectionString),
+                  Insert As New System.Data.SqlClient.SqlCommand("INSERT INTO Satelites (ProgramCode, SerialKey, IsActive, ExpirationDate) VALUES (@Code, '', 1, @Expired)", Connection)
                 Insert.Parameters.AddWithValue("@Code", Product)
                 Insert.Parameters.AddWithValue("@Expired", Today.AddDays(-30))
                 Connection.Open()
