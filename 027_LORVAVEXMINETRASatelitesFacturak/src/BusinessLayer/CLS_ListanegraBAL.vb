@@ -34,6 +34,12 @@ Namespace BusinessLayer
         End Set
     End Property
 
+        ''' <summary>Replaces the black list with the rows loaded beside its book (CLS_ListanegraDAO.UpdateBulk).</summary>
+        Public Sub Save()
+            dq.TruncateLista()
+            dq.UpdateBulk()
+        End Sub
+
     End Class
 
 End Namespace
