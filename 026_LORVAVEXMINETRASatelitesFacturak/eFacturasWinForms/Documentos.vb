@@ -145,6 +145,7 @@ Public Class xFEC820110
         Original
         Customize
         Database
+        ValidaNET
     End Enum
 
     Private ReadOnly UpdateButton As New BarButtonItem With {.Caption = "Actualizar catálogos"}

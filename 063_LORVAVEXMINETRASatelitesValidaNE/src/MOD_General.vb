@@ -94,7 +94,7 @@ Public Module MOD_General
 
     ''' <summary>Receives the CFDs of the folder (the configured one when none), processing them at once when Automatic.</summary>
     Public Sub PerformReceiveCFDsClick(ByVal sender As Object, ByVal Automatic As Boolean, ByVal Path As String)
-        If String.IsNullOrEmpty(Path) AndAlso Facturak.MOD_General.gGeneralConfig IsNot Nothing Then Path = Facturak.MOD_General.gGeneralConfig.ImportXmlPath
+        If String.IsNullOrEmpty(Path) AndAlso Facturak.MOD_General.gGeneralConfig IsNot Nothing Then Path = Facturak.MOD_General.gGeneralConfig.ImportInputDirectory
         PerformImportCfd(sender, Path, Automatic)
     End Sub
 

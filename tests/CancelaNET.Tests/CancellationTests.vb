@@ -1,4 +1,3 @@
-Imports System.IO.Pipes
 Imports LORVAVEX.MINETRA.Satelites.CancelaNET.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.CancelaNET.EntityObjects
 
@@ -69,14 +68,8 @@ Public Class CancellationTests
             Written.ProjectCode = "1" : Written.ProjectName = "Demo"
             Written.LoadXMLSchema() : Written.Save()
             LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
-            Using Host As New NamedPipeServerStream("ConnectionServer"),
-                  Run As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" admin admin PB_CANCELACION_CFDI_CMD", Program)) With {.UseShellExecute = False})
-                Dim Connecting As IAsyncResult = Host.BeginWaitForConnection(Nothing, Nothing)
-                Assert.True(Connecting.AsyncWaitHandle.WaitOne(120000), "CancelaNet did not connect to its host")
-                Host.EndWaitForConnection(Connecting)
-                Dim Messages As String = New StreamReader(Host, Text.Encoding.ASCII).ReadToEnd()
-                Assert.True(Run.WaitForExit(60000), "CancelaNet did not end")
-                Assert.Contains("P_100", Messages)
+            Using Host As New PipeHost(LORVAVEX.MINETRA.WinForms.Chk_Net.Classes.PipeServerName)
+                Assert.Contains("P_100", Host.Run(Program, "admin admin PB_CANCELACION_CFDI_CMD"))
             End Using
         End Using
     End Sub

@@ -1,9 +1,8 @@
-Imports System.IO.Pipes
 Imports LORVAVEX.MINETRA.Satelites.ValidaNET
 
 ''' <summary>
 ''' ValidaNET.exe &lt;login&gt; &lt;password&gt; &lt;code&gt;: CHKAUTO runs the installer on the project and tells
-''' its host (the pipe ConnectionServer) its progress or its error; a folder of received CFD XML is
+''' its host (the pipe MyApplication.Server) its progress or its error; a folder of received CFD XML is
 ''' imported through the import window, which refuses a file that is no CFDI.
 ''' </summary>
 Public Class ProgramTests
@@ -35,14 +34,8 @@ Public Class ProgramTests
     ''' <summary>Runs ValidaNET.exe admin admin CHKAUTO as its host does: the messages it writes to the pipe.</summary>
     Private Shared Function RunChkAuto() As String
         ' The pipe the program's start names (MyApplication.Server), in byte mode: Mono has no message mode.
-        Using Host As New NamedPipeServerStream("ConnectionServer"),
-              Run As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" admin admin CHKAUTO", Program)) With {.UseShellExecute = False})
-            Dim Connecting As IAsyncResult = Host.BeginWaitForConnection(Nothing, Nothing)
-            Assert.True(Connecting.AsyncWaitHandle.WaitOne(120000), "ValidaNET did not connect to its host")
-            Host.EndWaitForConnection(Connecting)
-            Dim Messages As String = New StreamReader(Host, Text.Encoding.ASCII).ReadToEnd()
-            Assert.True(Run.WaitForExit(60000), "ValidaNET did not end")
-            Return Messages
+        Using Host As New PipeHost(LORVAVEX.MINETRA.Satelites.ValidaNET.My.MyApplication.Server)
+            Return Host.Run(Program, "admin admin CHKAUTO")
         End Using
     End Function
 

@@ -744,9 +744,9 @@ Partial Public Class CLS_Cancelacion_BAL
                         _Cancelaciones_Info.MotivoCancelacion = Convert.ToString(Factura(Literales.Motivo))
 
                         CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.RespondiendoSolicitudes, .MssgGral = Literales.Proveedor, .MssgDet = _Cancelaciones_Info.UUID})
-                        Dim Mensaje As String = ReponderSolicitud(CallBack, _Cancelaciones_Info, AceptacionSolicitudes, CLS_FacturasCancelacion_Info.eTipoCancelacion.Aceptar, CStr(Factura(Literales.MotivoDecline)), False)
+                        Dim Mensaje As String = ReponderSolicitud(CallBack, _Cancelaciones_Info, AceptacionSolicitudes, CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, CStr(Factura(Literales.MotivoDecline)), False)
                         If String.IsNullOrWhiteSpace(Mensaje) Then SolicitudesAProcesar.Add(_Cancelaciones_Info)
-                        NotificarResumenCancelacionResponsables(CallBack, _Cancelaciones_Info.RFCEmisor, CStr(Factura(Literales.EmailEmisor)))
+                        NotificarResumenCancelacionResponsables(CStr(Factura(Literales.EmailEmisor)), dt)
                         CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = Literales.Se_actualizo_el_estatus_de_la_solicitud, .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = dx})
                         CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = If(String.IsNullOrWhiteSpace(Mensaje), Literales.Se_actualizo_el_estatus_de_la_solicitud, Mensaje), .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = dx})
 
@@ -795,7 +795,7 @@ Partial Public Class CLS_Cancelacion_BAL
                     Return Literales.unable_to_reject_this_voucher
                 End If
 
-                If SolicitudInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.PeticionCancelacion Then
+                If SolicitudInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                     Return String.Format(Literales.No_puede_rechazar_esta_solicitud_de_cancelacion_debido_a_que_la_factur, SolicitudInfo.FolioSerie, SolicitudInfo.FolioNumber, SolicitudInfo.RFCEmisor)
                 End If
 
@@ -806,7 +806,7 @@ Partial Public Class CLS_Cancelacion_BAL
                     Return Literales.Please_specify_the_reason_for_the_cancellation
                 End If
 
-                Dim EmailToSend As String = If(TipoOperacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Ninguno, SolicitudInfo.EmailReceptor, SolicitudInfo.EmailEmisor)
+                Dim EmailToSend As String = If(TipoOperacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, SolicitudInfo.EmailReceptor, SolicitudInfo.EmailEmisor)
                 If Not String.IsNullOrWhiteSpace(EmailToSend) Then
                     EmailToSend += String.Format(Literales.Punto_y_coma_y_0, motivo)
                 Else
@@ -897,7 +897,7 @@ Partial Public Class CLS_Cancelacion_BAL
             For Each Solicitud In solicitudes
                 Try
                     CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.RespondiendoSolicitudes, .MssgGral = Literales.Respondiendo_solicitud, .MssgDet = Literales.Enviando_respuesta})
-                    Dim Tarea As Task(Of CLS_FacturasCancelacion_Info) = ReponderSolicitudAsync(CallBack, Solicitud, True, CLS_FacturasCancelacion_Info.eTipoCancelacion.Aceptar, String.Empty)
+                    Dim Tarea As Task(Of CLS_FacturasCancelacion_Info) = ReponderSolicitudAsync(CallBack, Solicitud, True, CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, String.Empty)
                     Tareas.Add(Tarea)
                 Catch ex As Exception
                     Console.WriteLine(ex.Message)

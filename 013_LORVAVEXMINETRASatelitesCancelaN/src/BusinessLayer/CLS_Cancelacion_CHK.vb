@@ -128,7 +128,7 @@ Namespace BusinessLayer
                 Dim ComprobantesACancelarBAL As New CLS_ComprobantesACancelar_BAL
                 ListBooks.Add(ComprobantesACancelarBAL.GetBookStructure("Cancelaciones"))
 
-                Dim company As New CLS_CompaniaBAL
+                Dim company As New Facturak.CLS_CompaniaBAL
                 ListBooks.Add(company.GetCompanyInfoBookStructure("Cancelaciones"))
                 'La segunda consulta nos ayuda a ligar las tablas Inventario MOVIMIENTO con el libro FacturasCancelacion
                 SqlHelper.ExecuteNonQuery(QRY_FacturasEmitidas_FK_Inventario_Movimiento, SystemConnectionString)

@@ -66,7 +66,7 @@ Namespace BusinessLayer
             Registro.Id = ComprobantesACancelarDAL.GetId(Registro.UUID)
             If Registro.Id <= 0 Then Registro.Id = ComprobantesACancelarDAL.Insert(Registro)
             Try
-                Dim Estatus As CLS_CfdiStatusInfo = CLS_ComprobanteBAL.GetCfdiStatus(Registro.RFCEmisor, Registro.RFCReceptor, Registro.Total, Registro.UUID)
+                Dim Estatus As Facturak.EntityObjects.CLS_CfdiStatusInfo = CLS_ComprobanteBAL.GetCfdiStatus(Registro.RFCEmisor, Registro.RFCReceptor, Registro.Total, Registro.UUID)
                 If Estatus Is Nothing Then Throw New Exception(String.Format("El SAT no devolvió el estatus del CFDI {0}.", Registro.UUID))
                 Registro.Estatus = Estatus.Estado
                 Registro.EsCancelable = Estatus.EsCancelable

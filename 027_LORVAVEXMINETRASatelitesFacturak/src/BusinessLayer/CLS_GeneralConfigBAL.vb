@@ -37,6 +37,11 @@ Namespace BusinessLayer
             Return GeneralConfigInfo.Id
         End Function
 
+        ''' <summary>Stores the configuration with its defaults while none is stored (the satellites' installers).</summary>
+        Public Sub VerifyGuardataSetup()
+            If dq.GetEntityObject() Is Nothing Then Save(New CLS_GeneralConfigInfo)
+        End Sub
+
         ''' <summary>
         ''' The book and its template: one header field per column of CLS_GeneralConfigInfo.FieldName
         ''' (flags and numbers as numbers, the rest as text).

@@ -25,6 +25,8 @@ Namespace DataLayer
         Public Enum TipoReporteRecibidos
             Importados = 1
             Errores = 2
+            Pagadas = 3
+            Vencidas = 4
         End Enum
 #End Region
 
