@@ -72,11 +72,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 ' Emision groups under the grouping button; Recepcion groups under the client
                 ' cancel button and hides the new-document button.
                 Select Case Me.TipoCancelacion
-                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.Emision
+                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
                         GVW_CXC.ViewCaption = "Bandeja de Documentos Emitidos"
                         RNBB_Agrupar.GroupIndex = 0
                         RNBB_Agrupar.Group()
-                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.Recepcion
+                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
                         GVW_CXC.ViewCaption = "Bandeja de Documentos Recibidos"
                         BBR_OP_CancelarCFDI_Cliente.GroupIndex = 0
                         BBR_OP_CancelarCFDI_Cliente.Group()
@@ -102,11 +102,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
 
                 ' The open-document button is shown only for received documents.
-                RBI_ItemSaveAll.Visible = Me.TipoCancelacion <> CLS_FacturasCancelacion_Info.eTipoCancelacion.Emision
+                RBI_ItemSaveAll.Visible = Me.TipoCancelacion <> CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
 
                 For Each c As CancelacionConfigProjectsConfig In Me._cancelConfig.ProjectsConfig
                     Me.ActivateProject(c.ProjectId)
-                    If Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Recepcion Then
+                    If Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
                         Dim ACFCBAL As New CLS_CancelacionCFDI
                         Me.InitializeInvoiceFunctions(ACFCBAL)
 
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                             ' The grouping key comes from the issuer column for Emision and the
                             ' receiver column for Recepcion, so the same table groups differently
                             ' by type.
-                            Dim Key As String = Rec(If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Emision, My.Resources.TXT_PREFIX_EMISOR.ToUpper, My.Resources.TXT_PREFIX_RECEPTOR.ToUpper)).ToString
+                            Dim Key As String = Rec(If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, My.Resources.TXT_PREFIX_EMISOR.ToUpper, My.Resources.TXT_PREFIX_RECEPTOR.ToUpper)).ToString
                             Dim FieldValue As String = Rec(My.Resources.TXT_PREFIX_UUID.ToUpper()).ToString
                             ' Rows with a null or blank UUID are left out of the grouping, though
                             ' they still stay in the grid.
@@ -182,7 +182,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Try
                 Dim _EventsDic As New Dictionary(Of String, List(Of String))
 
-                If TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Emision Then
+                If TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente Then
 
 
                     Dim DTRecords As DataTable = TryCast(Me.GC_CXC.DataSource, DataTable)
@@ -285,12 +285,12 @@ Partial Public NotInheritable Class CancelacionResponseForm
                     Me.InitializeInvoiceFunctions(CancBll)
 
                     Select Case Me.TipoCancelacion
-                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.Emision
+                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
                             CancBll.ConsultarRespuestasPendientesDeClientes(0,
                                                                             sMsg,
                                                                             _EventsDic(c.RFC),
                                                                             True)
-                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.Recepcion
+                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
                             CancBll.ConsultarRespuestasPendientesAProveedores(sMsg,
                                                                               True)
                             '--------- Al entrar a esta forma se deberian completar el catalogo de clientes/proveedores----
@@ -324,7 +324,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Next
 
 
-                Me.GC_CXC.DataSource = Me.LoadCancellations(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Recepcion)
+                Me.GC_CXC.DataSource = Me.LoadCancellations(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
 
                 Me.GVW_CXC.BestFitColumns()
 
@@ -404,7 +404,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Dim IdEntity As String = CStr(GVW_CXC.GetRowCellValue(rowHandle, My.Resources.TXT_PREFIX_IntId.ToUpper))
                 ' The RFC column is chosen by type, and the project is applied from it before the
                 ' general configuration is read.
-                Dim CustomerRFC As String = CStr(GVW_CXC.GetRowCellValue(rowHandle, If(TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Emision, My.Resources.TXT_PREFIX_EMISOR.ToUpper, My.Resources.TXT_PREFIX_RECEPTOR.ToUpper)))
+                Dim CustomerRFC As String = CStr(GVW_CXC.GetRowCellValue(rowHandle, If(TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, My.Resources.TXT_PREFIX_EMISOR.ToUpper, My.Resources.TXT_PREFIX_RECEPTOR.ToUpper)))
                 'Determinar el project id dependiendo del RFC del customer.
                 Me.ApplyProjectByRfc(CustomerRFC)
 
@@ -421,9 +421,9 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Call SatelliteModule.OpenSatelliteDocument(_CfgInfo,
                                                            Entity,
                                                            CInt(IdEntity),
-                                                           If(TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Emision,
-                                                               SatelliteModule.SatelliteKind.FacturasCFDI,
-                                                               SatelliteModule.SatelliteKind.Comprobante),
+                                                           If(TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente,
+                                                               SatelliteModule.SatelliteKind.Facturak,
+                                                               SatelliteModule.SatelliteKind.ValidaNet),
                                                            True)
                 ' Finally still runs after this Exit Sub and restores the message, events and
                 ' cursor.

@@ -58,10 +58,10 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Exit Sub
             End If
             Dim iFolioIndex As Integer = ltFolios(0)
-            ' The issuer RFC column depends on the cancellation type. Enviadas reads the generic
+            ' The issuer RFC column depends on the cancellation type. A supplier's request reads the generic
             ' cancel field for RFCEmisor, and any other type reads the description of the receive
             ' field.
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioIndex, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Enviadas, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
+            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioIndex, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
             Dim sUUID As String = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper)
             ' The cell value is converted to Integer implicitly. A non-numeric folio throws, and
             ' the Catch below reports it.
@@ -74,12 +74,12 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
             Dim oGralConfig As CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             ' Only the Guardata project id from the general configuration is passed. The kind
-            ' argument is Recibidos for Enviadas and Emitidos for every other type.
+            ' argument is ValidaNet (received) for a supplier's request and Facturak (issued) for every other type.
             Dim xmlComprobante As String = SatelliteModule.GetSatelliteXml(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {
                 {SatelliteModule.SatelliteKind.Guardata, oGralConfig.IdGuardataProject}
-            }, sUUID, iFolio, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Enviadas,
-                                   SatelliteModule.SatelliteKind.Recibidos,
-                                   SatelliteModule.SatelliteKind.Emitidos), True)
+            }, sUUID, iFolio, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
+                                   SatelliteModule.SatelliteKind.ValidaNet,
+                                   SatelliteModule.SatelliteKind.Facturak), True)
 
             ' Closed before ShowDialog so the modal viewer is not covered by the wait form.
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
@@ -139,7 +139,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Exit Sub
             End If
             Dim iFolioIndex As Integer = ltFolios(0)
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioIndex, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Enviadas, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper,
+            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioIndex, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper,
                 SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
             Dim sUUID As String = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper)
             Dim iFolio As Integer = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio.GetDescription).ToUpper)
@@ -152,9 +152,9 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' retrieves the content differs.
             Dim xmlComprobante As String = SatelliteModule.GetCancelledAcknowledgement(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {
                 {SatelliteModule.SatelliteKind.Guardata, oGralConfig.IdGuardataProject}
-            }, sUUID, iFolio, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Enviadas,
-                                   SatelliteModule.SatelliteKind.Recibidos,
-                                   SatelliteModule.SatelliteKind.Emitidos), True)
+            }, sUUID, iFolio, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
+                                   SatelliteModule.SatelliteKind.ValidaNet,
+                                   SatelliteModule.SatelliteKind.Facturak), True)
 
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
             Dim fImprimir As New InvoiceXmlViewerForm(New CLS_ComprobanteInfo With {.CFDXML = xmlComprobante})
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Dim iFolioIndex As Integer = iFolioRow
             ' The same type-dependent RFC column as in the viewers. The value selects the project
             ' before the cancellation record is read.
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioRow, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Enviadas, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
+            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioRow, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
 
             ApplyProjectByRfc(sEmisor)
 
@@ -231,9 +231,9 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Exit Sub
             End If
 
-            ' The code continues only when the stored status equals CancelacionRechazada. Any
+            ' The code continues only when the stored status equals EnProceso. Any
             ' other status stops here with the not-pending message.
-            If infoCancelacion.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionRechazada Then
+            If infoCancelacion.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
                 MessageBox.Show(String.Format(I.AppResMsg.GetString("msgErrFolioNoEstaPendienteDeCancelacion"), infoCancelacion.FolioSerie, infoCancelacion.FolioNumber, infoCancelacion.RFCEmisor), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -360,7 +360,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
             iFolioRow = ltFolios(0)
             Dim iFolioIndex As Integer = iFolioRow
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioRow, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.Enviadas, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
+            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioRow, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
 
             ApplyProjectByRfc(sEmisor)
 
@@ -381,8 +381,8 @@ Partial Public NotInheritable Class CancelacionResponseForm
             End If
 
             ' The same status gate as acceptance. Only records whose status equals
-            ' CancelacionRechazada go on.
-            If infoCancelacion.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionRechazada Then
+            ' EnProceso go on.
+            If infoCancelacion.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
                 MessageBox.Show(String.Format(I.AppResMsg.GetString("msgErrFolioNoEstaPendienteDeCancelacion"), infoCancelacion.FolioSerie, infoCancelacion.FolioNumber, infoCancelacion.RFCEmisor), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub

@@ -230,7 +230,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         Throw New Exception("No se encontró el comprobante en la base de datos.")
                     End If
 
-                    If oCancelado.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.CancelarEnProceso Then
+                    If oCancelado.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                         Throw New Exception("El comprobante no está listo para responder una solicitud de cancelación.")
                     End If
 

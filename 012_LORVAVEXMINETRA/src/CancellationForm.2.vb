@@ -114,13 +114,13 @@ Partial Public NotInheritable Class CancellationForm
                 ' Any other type gets neither a caption nor grouping.
                 Select Case GetCancelationType()
 
-                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR
+                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
                         grvTabla.ViewCaption = "Facturas por Cancelar"
 
                         gcProveedor.GroupIndex = 0
                         gcProveedor.Group()
 
-                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR
+                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
                         grvTabla.ViewCaption = "Cancelaciones solicitadas"
 
                         gcCliente.GroupIndex = 0
@@ -131,7 +131,7 @@ Partial Public NotInheritable Class CancellationForm
 
 
                 xtraTabCFDI.Text = "Resultado consulta en ERP " & ReadLastVerify()
-                btnConsultarRespuestas.Visible = GetCancelationType() <> CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR
+                btnConsultarRespuestas.Visible = GetCancelationType() <> CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
 
                 ' Each project is activated and recorded before its CLS_CancelacionCFDI is built
                 ' and attached. Keep that order so the object is set up under the current project.
@@ -140,7 +140,7 @@ Partial Public NotInheritable Class CancellationForm
                     ActivateProject(ObjProjectConfig.ProjectId)
                     SetCurrentProjectId(CStr(ObjProjectConfig.ProjectId))
 
-                    If GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR Then
+                    If GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
                         Dim objBal As New CLS_CancelacionCFDI()
                         AttachInterfaces(objBal)
 
@@ -168,7 +168,7 @@ Partial Public NotInheritable Class CancellationForm
                             ' xtraTabErroresEmision otherwise. Data columns are looked up by the
                             ' upper-cased Name of these controls, so renaming a control changes
                             ' which column is read.
-                            Dim RFC As String = row.Item(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper).ToString()
+                            Dim RFC As String = row.Item(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper).ToString()
                             Dim UUID As String = row.Item(xtraTabUUID.Name.ToUpper()).ToString()
 
                             ' IsDBNull must come first. AndAlso stops there, so a DBNull UUID
@@ -225,7 +225,7 @@ Partial Public NotInheritable Class CancellationForm
             Try
                 ' This is filled only for GENERADOR. For PROVEEDOR it stays empty and is not used.
                 Dim asociacionUUIDporRFC As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))
-                If (GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR) Then
+                If (GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente) Then
                     Dim data As DataTable = TryCast(TrabajoBindingSource.DataSource, DataTable)
                     If (data Is Nothing OrElse data.Rows.Count <= 0) Then
                         If xwaitSplashManager.IsSplashFormVisible Then
@@ -304,9 +304,9 @@ Partial Public NotInheritable Class CancellationForm
                     AttachInterfaces(objBal)
 
                     Select Case GetCancelationType()
-                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR
+                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
                             objBal.ConsultarRespuestasPendientesDeClientes(0, listaCancelados, asociacionUUIDporRFC(proyecto.RFC), True)
-                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR
+                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
                             objBal.ConsultarRespuestasPendientesAProveedores(listaCancelados, True)
 
                             If String.IsNullOrEmpty(_cancelConfig.GeneralConfig.DataSource) Then
@@ -335,7 +335,7 @@ Partial Public NotInheritable Class CancellationForm
 
                 ' The data is reloaded once, after every project has been queried. The flag is
                 ' True only for PROVEEDOR, whereas the load always passes True.
-                TrabajoBindingSource.DataSource = LoadCancellations(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR)
+                TrabajoBindingSource.DataSource = LoadCancellations(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
                 grvTabla.BestFitColumns()
                 xtraTabCFDI.Text = "Resultado consulta en ERP " & ReadLastVerify()
                 If xwaitSplashManager.IsSplashFormVisible Then
@@ -426,7 +426,7 @@ Partial Public NotInheritable Class CancellationForm
                 Dim selectedRow As Integer = listId(0)
                 Dim uuid As String = CStr(grvTabla.GetRowCellValue(selectedRow, xtraTabUUID.Name.ToUpper()))
                 Dim documentId As String = CStr(grvTabla.GetRowCellValue(selectedRow, ""))
-                Dim rfc As String = CStr(grvTabla.GetRowCellValue(selectedRow, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper()))
+                Dim rfc As String = CStr(grvTabla.GetRowCellValue(selectedRow, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper()))
                 ' The project for the row's RFC is selected before the document is opened. The RFC
                 ' column follows the same type rule as the load.
                 SelectProject(rfc)
@@ -441,7 +441,7 @@ Partial Public NotInheritable Class CancellationForm
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                SatelliteModule.OpenSatelliteDocument(satelites, uuid, CInt(documentId), CType(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR, 3, 2), SatelliteModule.SatelliteKind), True)
+                SatelliteModule.OpenSatelliteDocument(satelites, uuid, CInt(documentId), CType(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, 3, 2), SatelliteModule.SatelliteKind), True)
 
             Catch ex As Exception
                 If xwaitSplashManager.IsSplashFormVisible Then

@@ -80,7 +80,7 @@ Partial Public NotInheritable Class CancellationForm
             ' Column names are upper-cased. Egresos reads the UUID column and every other type
             ' reads UUID_Timbrado_Por_Sat, so this choice must match the satellite kind chosen
             ' below.
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Egresos, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
             Dim _RFC As String = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.RFCProveedor.ToUpper())
             ' The cell is an Object converted to Integer. An empty or non-numeric cell throws
             ' here, and the outer Catch shows that error.
@@ -94,7 +94,7 @@ Partial Public NotInheritable Class CancellationForm
             ' Egresos reads from XMLS and every other type reads from XMLPAC, the same split as
             ' the UUID column above. The Guardata project id comes from the general configuration
             ' loaded just before.
-            Dim cadenaXML As String = SatelliteModule.GetSatelliteXml(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {{SatelliteModule.SatelliteKind.Guardata, _generalConfig.IdGuardataProject}}, _RFC, _IdGuadata, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Egresos, SatelliteModule.SatelliteKind.XMLS, SatelliteModule.SatelliteKind.XMLPAC), True)
+            Dim cadenaXML As String = SatelliteModule.GetSatelliteXml(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {{SatelliteModule.SatelliteKind.Guardata, _generalConfig.IdGuardataProject}}, _RFC, _IdGuadata, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
 
             ' Closed before ShowDialog so the modal viewer is not covered by the wait form.
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class CancellationForm
 
             ' Se obtienen los datos necesarios
             Dim selectedRowHandle As Integer = selectedsIDs(0)
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Egresos, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
             Dim _RFC As String = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.RFCProveedor.ToUpper())
             Dim _IdGuadata As Integer = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.IDGuardata.ToUpper())
 
@@ -167,7 +167,7 @@ Partial Public NotInheritable Class CancellationForm
 
             ' Uses the same kind mapping as the XML preview: Egresos reads XMLS, the rest read
             ' XMLPAC.
-            Dim cadenaXML As String = SatelliteModule.GetCancelledAcknowledgement(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {{SatelliteModule.SatelliteKind.Guardata, _generalConfig.IdGuardataProject}}, _RFC, _IdGuadata, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Egresos, SatelliteModule.SatelliteKind.XMLS, SatelliteModule.SatelliteKind.XMLPAC), True)
+            Dim cadenaXML As String = SatelliteModule.GetCancelledAcknowledgement(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {{SatelliteModule.SatelliteKind.Guardata, _generalConfig.IdGuardataProject}}, _RFC, _IdGuadata, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
 
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
 
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class CancellationForm
             Dim selectedRowHandle As Integer = selectedsIDs(0)
 
             ' Se obtienen los datos necesarios
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Egresos, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
             SelectProject(_UUID)
 
             Dim _generalConfig As CLS_GeneralConfigInfo = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion()
@@ -244,9 +244,9 @@ Partial Public NotInheritable Class CancellationForm
                 Exit Sub
             End If
 
-            ' Only a record in Processed status can be answered. Any other status stops here
+            ' Only a record in EnProceso status can be answered. Any other status stops here
             ' before the reason dialog opens.
-            If (cancelacionInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.Processed) Then
+            If (cancelacionInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso) Then
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
                 MessageBox.Show(String.Format("La factura {0} con UUID: {1} del proveedor {2} no tiene solicitu de cancelación.", cancelacionInfo.FolioSerie, cancelacionInfo.FolioNumber, cancelacionInfo.RFCEmisor),
                             StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -371,7 +371,7 @@ Partial Public NotInheritable Class CancellationForm
             Dim selectedRowHandle As Integer = selectedsIDs(0)
 
             ' Se obtienen los datos necesarios
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Egresos, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
             SelectProject(_UUID)
 
             Dim _generalConfig As CLS_GeneralConfigInfo = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion()
@@ -389,7 +389,7 @@ Partial Public NotInheritable Class CancellationForm
 
             ' Only a Processed cancellation request can be rejected. Other statuses stop before
             ' the dialog.
-            If (cancelacionInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.Processed) Then
+            If (cancelacionInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso) Then
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
                 MessageBox.Show(String.Format("La factura {0} con UUID: {1} del proveedor {2} no tiene solicitu de cancelación.", cancelacionInfo.FolioSerie, cancelacionInfo.FolioNumber, cancelacionInfo.RFCEmisor),
                             StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -292,7 +292,7 @@ Partial Public NotInheritable Class CancellationForm
 
                     If gf_CancelacionInfo Is Nothing Then
                         Throw New Exception("No fue posible obtener la información de la petición de cancelación.")
-                    ElseIf Not gf_CancelacionInfo.EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.EnReclamo Then
+                    ElseIf Not gf_CancelacionInfo.EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                         Throw New Exception("El estatus de la petición de cancelación cambió, no es posible responderla.")
                     End If
 
@@ -333,7 +333,7 @@ Partial Public NotInheritable Class CancellationForm
                     gf_CancelacionInfo = gf_FacturasCancelacion_BAL.GetCancelacionInfo(gf_CancelacionInfo.UUID)
 
                     'Si tras los eventos el estatus es Cancelado ó No cancelado, se notifica al emisor 
-                    If gf_CancelacionInfo.EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.Cancelado OrElse gf_CancelacionInfo.EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.NoCancelado Then
+                    If gf_CancelacionInfo.EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.Cancelado OrElse gf_CancelacionInfo.EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.SolicitudRechazada Then
 
                         'Obtener email se registro para el RFC del proveedor
                         Try

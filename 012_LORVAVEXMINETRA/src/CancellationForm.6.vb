@@ -18,7 +18,7 @@ Partial Public NotInheritable Class CancellationForm
         Try
 
             GetCaptionLayoutItem().Text = "Descargando Datos de la Fecha: " + ReadLastVerify()
-            If Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.FacturaCFDI Then
+            If Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
                 Dim oCancelacionCFDI As New CLS_CancelacionCFDI
                 Me.AttachInterfaces(oCancelacionCFDI)
                 ' A configured data source replaces auto-completion of the CFDI data.
@@ -42,7 +42,7 @@ Partial Public NotInheritable Class CancellationForm
                     For Each dr As DataRow In dtbFacturas.Rows
                         ' The issuer column depends on the cancellation type: Factura uses
                         ' RFCEMISOR and every other type uses REP_FTE.
-                        Dim sRFC As String = dr.Item(If(Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Factura, "RFCEMISOR".ToUpper(), "REP_FTE".ToUpper())).ToString
+                        Dim sRFC As String = dr.Item(If(Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, "RFCEMISOR".ToUpper(), "REP_FTE".ToUpper())).ToString
                         Dim sClave As String = dr.Item("clave".ToUpper()).ToString
 
                         ' Rows with a null or blank key are skipped. The same issuer's keys go

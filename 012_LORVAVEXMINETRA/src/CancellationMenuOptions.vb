@@ -410,7 +410,7 @@ Public NotInheritable Class CancellationMenuOptions
 
             ' Only a request still En_Proceso can be answered. Any other status is refused before
             ' the user is asked.
-            If oFacCanInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.En_Proceso Then
+            If oFacCanInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                 Windows.Forms.MessageBox.Show(My.Resources.CANCELACION_ESTATUS_INVALIDO, My.Resources.MESSAGE_CAPTION, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End If
@@ -460,7 +460,7 @@ Public NotInheritable Class CancellationMenuOptions
                 Return
             End If
 
-            If oFacCanInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.En_Proceso Then
+            If oFacCanInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                 Windows.Forms.MessageBox.Show(My.Resources.CANCELACION_ESTATUS_INVALIDO, My.Resources.MESSAGE_CAPTION, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End If

@@ -117,7 +117,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                         Throw New Exception(Global.ResourceStrings.a(-1354080765))
                     End If
 
-                    If Not lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionEnProceso Then
+                    If Not lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                         Throw New Exception(Global.ResourceStrings.a(-1354084112))
                     End If
 
@@ -159,8 +159,8 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
                     ' Notifications go out only when the re-read status is a rejection, either by
                     ' the issuer or by the PAC.
-                    If lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionRechazadaPorEmisor _
-                    OrElse lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionRechazadaPorPAC Then
+                    If lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.SolicitudRechazada _
+                    OrElse lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.RechazoCancelacion Then
 
                         Try
 
@@ -343,7 +343,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                 'Si la solicitud de cancelación no tiene más de 72 horas
                                 If DateDiff(DateInterval.Hour, lDtFechaPolizadoStart, Date.Now) <= 72 Then
                                     'Obtenemos la información de facturak
-                                    Dim lStrTypeOfCancelNameCol As String = CStr(lShToGroupByClmComentarios.Rows(lInRowIndex).Item(If(ko() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Receptor,
+                                    Dim lStrTypeOfCancelNameCol As String = CStr(lShToGroupByClmComentarios.Rows(lInRowIndex).Item(If(ko() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
                                                                                  Global.ResourceStrings.a(-1354072793),
                                                                                  Global.ResourceStrings.a(-1354072725))))
                                     ActivateProjectByRfc(lStrTypeOfCancelNameCol)
@@ -359,7 +359,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                     ' Requests that are already resolved, or not found, are
                                     ' skipped without a message.
                                     If Not lObjComprobanteInfo Is Nothing AndAlso
-                                    lObjComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionEnProceso Then
+                                    lObjComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                         lSsManager.SetWaitFormCaption(Global.ResourceStrings.a(-1354088423))
                                         lSsManager.SetWaitFormDescription(Global.ResourceStrings.a(-1354081268))
 

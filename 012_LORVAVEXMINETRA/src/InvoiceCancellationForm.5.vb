@@ -63,10 +63,10 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                         ' When the lookup returns Nothing the row is skipped.
                                         Dim cancelacionSeleccionada As CLS_FacturasCancelacion_Info = New CLS_FacturasCancelacion_BAL().GetCancelacionInfo(dt.Rows(i)("UUID").ToString())
                                         If (cancelacionSeleccionada IsNot Nothing) Then
-                                            ' Only requests still in CFDICancel_Proveedor status
+                                            ' Only requests still in EnProceso status
                                             ' are rejected. Any other status leaves the row
                                             ' untouched.
-                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CFDICancel_Proveedor Then
+                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                                 splash.SetWaitFormCaption("Rechazando cancelacion")
                                                 splash.SetWaitFormDescription("Rechazando cancelacion")
                                                 cancelacionSeleccionada.MotivoCancelacion = "Solicitud de cancelacion fuera del periodo"
@@ -124,7 +124,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                                         Dim _comprobanteBAL As CLS_ComprobanteBAL = New CLS_ComprobanteBAL()
                                                         Dim cancelacionSeleccionada As CLS_FacturasCancelacion_Info = New CLS_FacturasCancelacion_BAL().GetCancelacionInfo(dt.Rows(i)("UUID").ToString())
                                                         If (cancelacionSeleccionada IsNot Nothing) Then
-                                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CFDICancel_Proveedor Then
+                                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                                                 splash.SetWaitFormCaption("Rechazando cancelacion")
                                                                 splash.SetWaitFormDescription("Rechazando cancelacion")
                                                                 cancelacionSeleccionada.MotivoCancelacion = "Solicitud de cancelacion fuera de periodo de aceptación"
@@ -177,7 +177,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     End Sub
 
     ''' <summary>
-    ''' Collects the selected non-group rows whose status is CFDICancel_Proveedor and opens the
+    ''' Collects the selected non-group rows whose status is EnProceso and opens the
     ''' rejection dialog for their UUIDs. sendMail is handed to SetIsBusy.
     ''' </summary>
     Private Sub OpenRejectionDialog(sendMail As Boolean)
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' non-numeric text raises an error that the Catch below wraps. Rows in any other
                 ' status are dropped without a message, and if none remain the dialog is not
                 ' opened.
-                If CDbl(verGridView.GetRowCellDisplayText(valor, "idestatus_cancelacion".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.CFDICancel_Proveedor Then
+                If CDbl(verGridView.GetRowCellDisplayText(valor, "idestatus_cancelacion".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                     SeleccionadosCancelar.Add(Convert.ToString(verGridView.GetRowCellDisplayText(valor, "UUID")))
                 End If
             Next

@@ -83,6 +83,9 @@ namespace DevExpress.XtraLayout
         public bool FillControlToClientArea { get; set; } = true;
         public LayoutItemImageOptions ImageOptions { get; } = new LayoutItemImageOptions();
 
+        /// <summary>The item's tool tip (not shown by this stand-in).</summary>
+        public BaseLayoutItemOptionsToolTip OptionsToolTip { get; } = new BaseLayoutItemOptionsToolTip();
+
 
         /// <summary>Places this item beside another (left, right, above or below it) in that item's group.</summary>
         public void Move(BaseLayoutItem target, DevExpress.XtraLayout.Utils.InsertType insertType)

@@ -31,6 +31,9 @@ namespace DevExpress.XtraTab
 
         public new XtraTabPageCollection TabPages { get { return pages; } }
 
+        /// <summary>The control's colours and font (not applied by this stand-in).</summary>
+        public new DevExpress.Utils.AppearanceObject Appearance { get; } = new DevExpress.Utils.AppearanceObject();
+
         public XtraTabPage SelectedTabPage
         {
             get { return SelectedTab as XtraTabPage; }

@@ -10,6 +10,9 @@ namespace DevExpress.XtraTab
 
         internal XtraTabControl Owner { get; set; }
 
+        /// <summary>The page's colours (not applied by this stand-in).</summary>
+        public PageAppearance Appearance { get; } = new PageAppearance();
+
         public bool PageVisible
         {
             get { return pageVisible; }

@@ -25,6 +25,12 @@ namespace DevExpress.XtraGrid.Columns
             appearanceHeader.Changed += (s, e) => Changed();
         }
 
+        /// <summary>Whether the column sorts by its values or by their displayed text (not read by this stand-in).</summary>
+        public ColumnSortMode SortMode { get; set; }
+
+        /// <summary>Whether the column filters by its values or by their displayed text (not read by this stand-in).</summary>
+        public ColumnFilterMode FilterMode { get; set; }
+
         /// <summary>The view that holds the column.</summary>
         public ColumnView View { get; internal set; }
 
