@@ -48,7 +48,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Me.FormNameBarStaticItem.Caption = Me.Name
 
                 Me._loadingSplash = New CTRL_LoadingSplash(Me,
-                                                         CTRL_LoadingSplash.eLoadingType.ePicture,
+                                                         CTRL_LoadingSplash.eLoadingType.LoadingImage,
                                                          DevExpress.Utils.HorzAlignment.Center)
                 'Instanciar el objeto BackgroundCallBack, para que pueda interceptar el proceso en background.
                 Me.BackgroundCallback = New CLS_BackgroundCallBack
@@ -73,11 +73,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 ' cancel button and hides the new-document button.
                 Select Case Me.TipoCancelacion
                     Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
-                        GVW_CXC.ViewCaption = "Bandeja de Documentos Emitidos"
+                        gridView.ViewCaption = "Bandeja de Documentos Emitidos"
                         RNBB_Agrupar.GroupIndex = 0
                         RNBB_Agrupar.Group()
                     Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
-                        GVW_CXC.ViewCaption = "Bandeja de Documentos Recibidos"
+                        gridView.ViewCaption = "Bandeja de Documentos Recibidos"
                         BBR_OP_CancelarCFDI_Cliente.GroupIndex = 0
                         BBR_OP_CancelarCFDI_Cliente.Group()
                         RBB_COP_Nuevo.Visibility = BarItemVisibility.Never
@@ -123,11 +123,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
                 ' The initial load always passes True, while the reload after a query passes True
                 ' only for Recepcion.
-                Me.GC_CXC.DataSource = Me.LoadCancellations(True)
+                Me.grdPersonas.DataSource = Me.LoadCancellations(True)
 
-                If Not Me.GC_CXC.DataSource Is Nothing Then
+                If Not Me.grdPersonas.DataSource Is Nothing Then
 
-                    Dim DTRecords As DataTable = TryCast(Me.GC_CXC.DataSource, DataTable)
+                    Dim DTRecords As DataTable = TryCast(Me.grdPersonas.DataSource, DataTable)
                     If Not DTRecords Is Nothing Then
                         For Each Rec As DataRow In DTRecords.Rows
                             ' The grouping key comes from the issuer column for Emision and the
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 ' layout and the load still finishes.
                 Try
                     Dim Layout As CLS_xtraGridControl = New CLS_xtraGridControl
-                    Layout.RestoreDevexpressLayout(Name, CStr(Me.TipoCancelacion), Me.GVW_CXC)
+                    Layout.RestoreDevexpressLayout(Name, CStr(Me.TipoCancelacion), Me.gridView)
                 Catch
                     'Se atrapa el error y no hacer nada, significa que no es necesario porque no existe aun layout o versión es diferente.
                 End Try
@@ -185,7 +185,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 If TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente Then
 
 
-                    Dim DTRecords As DataTable = TryCast(Me.GC_CXC.DataSource, DataTable)
+                    Dim DTRecords As DataTable = TryCast(Me.grdPersonas.DataSource, DataTable)
                     ' With no table or no rows there is nothing to select, so the query stops
                     ' before asking for confirmation.
                     If DTRecords Is Nothing OrElse DTRecords.Rows.Count <= 0 Then
@@ -198,14 +198,14 @@ Partial Public NotInheritable Class CancelacionResponseForm
                     End If
 
                     Dim PListHandles As New List(Of Integer)
-                    Dim selectedRows As Integer() = Me.GVW_CXC.GetSelectedRows()
+                    Dim selectedRows As Integer() = Me.gridView.GetSelectedRows()
 
                     Dim lc As Integer
                     For Each lc In selectedRows
 
                         ' A group row handle stands for several data rows, so it is skipped
                         ' instead of being queried.
-                        If GVW_CXC.IsGroupRow(lc) Then
+                        If gridView.IsGroupRow(lc) Then
                             'Si es un Group Row no la puede cancelar porque en este momento cada Group row representa
                             'a varias filas, a lo mejor se puede implementar para que pueda cancelar todas las de
                             'ese grupo pero en este momento no tenemos ese requerimiento.
@@ -228,11 +228,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         Exit Sub
                     End If
                     For Each handleElement As Integer In PListHandles
-                        Dim issuerId As Integer = CInt(GVW_CXC.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_IDEMP.ToUpper()))
-                        Dim issuerRFC As String = CStr(GVW_CXC.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_RFC.ToUpper()))
-                        Dim issuerSN As String = CStr(GVW_CXC.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_SN.ToUpper()))
+                        Dim issuerId As Integer = CInt(gridView.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_IDEMP.ToUpper()))
+                        Dim issuerRFC As String = CStr(gridView.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_RFC.ToUpper()))
+                        Dim issuerSN As String = CStr(gridView.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_SN.ToUpper()))
 
-                        Dim RFC As String = CStr(GVW_CXC.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_EMISOR.ToUpper()))
+                        Dim RFC As String = CStr(gridView.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_EMISOR.ToUpper()))
 
                         ' Only rows whose IDEMP cell equals 6 are collected; the first selected
                         ' row with any other value shows its RFC and series/folio and ends the
@@ -241,7 +241,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                             MessageBox.Show($"El documento de la empresa {issuerRFC} Serie y Folio {issuerSN}, no está timbrado, no es posible cancelarlo.", My.Resources.TXT_ErrorDeValidacion, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Exit Sub
                         Else
-                            Dim uuid As String = GVW_CXC.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_UUID.ToUpper()).ToString()
+                            Dim uuid As String = gridView.GetRowCellValue(handleElement, My.Resources.TXT_PREFIX_UUID.ToUpper()).ToString()
                             If _EventsDic.ContainsKey(RFC) Then
                                 _EventsDic(RFC).Add(uuid)
                             Else
@@ -324,9 +324,9 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Next
 
 
-                Me.GC_CXC.DataSource = Me.LoadCancellations(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
+                Me.grdPersonas.DataSource = Me.LoadCancellations(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
 
-                Me.GVW_CXC.BestFitColumns()
+                Me.gridView.BestFitColumns()
 
                 ' The licence validity caption is recalculated after the query with the same rule
                 ' used at load.
@@ -373,8 +373,8 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 ' Group rows are dropped from the selection, so exactly one data row has to
                 ' remain.
                 Dim selectedRows As List(Of Integer) = New List(Of Integer)()
-                For Each i As Integer In GVW_CXC.GetSelectedRows()
-                    If Not GVW_CXC.IsGroupRow(i) Then
+                For Each i As Integer In gridView.GetSelectedRows()
+                    If Not gridView.IsGroupRow(i) Then
                         selectedRows.Add(i)
                     End If
                 Next
@@ -398,19 +398,19 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
                 Dim rowHandle As Integer = selectedRows(0)
 
-                Dim Entity As String = CStr(GVW_CXC.GetRowCellValue(rowHandle, My.Resources.TXT_PREFIX_UUID.ToUpper))
+                Dim Entity As String = CStr(gridView.GetRowCellValue(rowHandle, My.Resources.TXT_PREFIX_UUID.ToUpper))
                 ' An empty or non-numeric IntId cell makes the conversion to Integer below throw;
                 ' the Catch shows the storage error message.
-                Dim IdEntity As String = CStr(GVW_CXC.GetRowCellValue(rowHandle, My.Resources.TXT_PREFIX_IntId.ToUpper))
+                Dim IdEntity As String = CStr(gridView.GetRowCellValue(rowHandle, My.Resources.TXT_PREFIX_IntId.ToUpper))
                 ' The RFC column is chosen by type, and the project is applied from it before the
                 ' general configuration is read.
-                Dim CustomerRFC As String = CStr(GVW_CXC.GetRowCellValue(rowHandle, If(TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, My.Resources.TXT_PREFIX_EMISOR.ToUpper, My.Resources.TXT_PREFIX_RECEPTOR.ToUpper)))
+                Dim CustomerRFC As String = CStr(gridView.GetRowCellValue(rowHandle, If(TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, My.Resources.TXT_PREFIX_EMISOR.ToUpper, My.Resources.TXT_PREFIX_RECEPTOR.ToUpper)))
                 'Determinar el project id dependiendo del RFC del customer.
                 Me.ApplyProjectByRfc(CustomerRFC)
 
                 ' This configuration is loaded after the project is applied, so the storage
                 ' project id matches the document's company.
-                Dim Cfg As CLS_GeneralConfigInfo = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+                Dim Cfg As CLS_GeneralConfigInfo = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
                 Dim _CfgInfo As New Dictionary(Of SatelliteModule.SatelliteKind, Integer)
                 _CfgInfo.Add(SatelliteModule.SatelliteKind.Guardata, Cfg.IdGuardataProject)
 

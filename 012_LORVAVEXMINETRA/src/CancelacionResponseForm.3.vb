@@ -31,15 +31,15 @@ Partial Public NotInheritable Class CancelacionResponseForm
             oSplash.SetWaitFormCaption(Application.ProductName)
             oSplash.SetWaitFormDescription(I.AppResMsg.GetString("msgDescargandoArchivos"))
 
-            Me.SetProgramMessage(I.Msg.GetString("msgImprimiendo"))
+            Me.SetProgramMessage(I.AppResMsg.GetString("msgImprimiendo"))
             '=============================================================================================
             'Validación del folio a imprimir
             '=============================================================================================
             Dim ltFolios As New List(Of Integer)
             ' Group rows are skipped because GetSelectedRows can return group row handles, which
             ' have no cell values to read.
-            For Each iFolioRow As Integer In xGridView1.GetSelectedRows()
-                If Not xGridView1.IsGroupRow(iFolioRow) Then
+            For Each iFolioRow As Integer In gridView.GetSelectedRows()
+                If Not gridView.IsGroupRow(iFolioRow) Then
                     ltFolios.Add(iFolioRow)
                 End If
             Next
@@ -61,11 +61,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' The issuer RFC column depends on the cancellation type. A supplier's request reads the generic
             ' cancel field for RFCEmisor, and any other type reads the description of the receive
             ' field.
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioIndex, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
-            Dim sUUID As String = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper)
+            Dim sEmisor As String = gridView.GetRowCellValue(iFolioIndex, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
+            Dim sUUID As String = gridView.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper)
             ' The cell value is converted to Integer implicitly. A non-numeric folio throws, and
             ' the Catch below reports it.
-            Dim iFolio As Integer = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio.GetDescription).ToUpper)
+            Dim iFolio As Integer = gridView.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio.GetDescription).ToUpper)
 
 
             ' Called with the issuer RFC before the configuration is loaded and the document
@@ -77,7 +77,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' argument is ValidaNet (received) for a supplier's request and Facturak (issued) for every other type.
             Dim xmlComprobante As String = SatelliteModule.GetSatelliteXml(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {
                 {SatelliteModule.SatelliteKind.Guardata, oGralConfig.IdGuardataProject}
-            }, sUUID, iFolio, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
+            }, sUUID, iFolio, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
                                    SatelliteModule.SatelliteKind.ValidaNet,
                                    SatelliteModule.SatelliteKind.Facturak), True)
 
@@ -118,13 +118,13 @@ Partial Public NotInheritable Class CancelacionResponseForm
             oSplash.SetWaitFormCaption(Application.ProductName)
             oSplash.SetWaitFormDescription(I.AppResMsg.GetString("msgDescargandoArchivos"))
 
-            Me.SetProgramMessage(I.Msg.GetString("msgImprimiendo"))
+            Me.SetProgramMessage(I.AppResMsg.GetString("msgImprimiendo"))
             '=============================================================================================
             'Validación del folio a imprimir
             '=============================================================================================
             Dim ltFolios As New List(Of Integer)
-            For Each iFolioRow As Integer In xGridView1.GetSelectedRows()
-                If Not xGridView1.IsGroupRow(iFolioRow) Then
+            For Each iFolioRow As Integer In gridView.GetSelectedRows()
+                If Not gridView.IsGroupRow(iFolioRow) Then
                     ltFolios.Add(iFolioRow)
                 End If
             Next
@@ -139,10 +139,10 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Exit Sub
             End If
             Dim iFolioIndex As Integer = ltFolios(0)
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioIndex, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper,
+            Dim sEmisor As String = gridView.GetRowCellValue(iFolioIndex, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper,
                 SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
-            Dim sUUID As String = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper)
-            Dim iFolio As Integer = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio.GetDescription).ToUpper)
+            Dim sUUID As String = gridView.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper)
+            Dim iFolio As Integer = gridView.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.Folio.GetDescription).ToUpper)
 
 
             ApplyProjectByRfc(sEmisor)
@@ -152,7 +152,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' retrieves the content differs.
             Dim xmlComprobante As String = SatelliteModule.GetCancelledAcknowledgement(New Dictionary(Of SatelliteModule.SatelliteKind, Integer) From {
                 {SatelliteModule.SatelliteKind.Guardata, oGralConfig.IdGuardataProject}
-            }, sUUID, iFolio, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
+            }, sUUID, iFolio, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
                                    SatelliteModule.SatelliteKind.ValidaNet,
                                    SatelliteModule.SatelliteKind.Facturak), True)
 
@@ -189,8 +189,8 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Me.SetProgramMessage(Application.ProductName)
             Dim ltFolios As New List(Of Integer)
             Dim iFolioRow As Integer
-            For Each iFolioRow In xGridView1.GetSelectedRows()
-                If Not xGridView1.IsGroupRow(iFolioRow) Then
+            For Each iFolioRow In gridView.GetSelectedRows()
+                If Not gridView.IsGroupRow(iFolioRow) Then
                     ltFolios.Add(iFolioRow)
                 End If
             Next
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Dim iFolioIndex As Integer = iFolioRow
             ' The same type-dependent RFC column as in the viewers. The value selects the project
             ' before the cancellation record is read.
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioRow, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
+            Dim sEmisor As String = gridView.GetRowCellValue(iFolioRow, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
 
             ApplyProjectByRfc(sEmisor)
 
@@ -221,7 +221,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Dim infoCancelacion As New CLS_FacturasCancelacion_Info
 
             ' The UUID from the grid is the key for the stored cancellation record.
-            Dim sUUIDKey As String = ((xGridView1.GetRowCellValue(ltFolios(0), SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper))).ToString
+            Dim sUUIDKey As String = ((gridView.GetRowCellValue(ltFolios(0), SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper))).ToString
 
             infoCancelacion = oCancelacionBal.GetCancelacionInfo(sUUIDKey)
             ' Nothing means no cancellation record exists for this UUID, so nothing is sent.
@@ -248,7 +248,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
 
 
-            Dim sEmail As String = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor.GetDescription()).ToUpper).ToString
+            Dim sEmail As String = gridView.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor.GetDescription()).ToUpper).ToString
             ' A blank e-mail cell falls back to a lookup by the record's issuer RFC. The result
             ' only pre-fills the reason dialog.
             If String.IsNullOrWhiteSpace(sEmail) Then
@@ -267,7 +267,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             If frmMotivos.ShowDialog = DialogResult.Yes Then
                 oSplash.ShowWaitForm()
                 oSplash.SetWaitFormCaption(Application.ProductName)
-                oSplash.SetWaitFormDescription(I.Msg.GetString("msgProcesando"))
+                oSplash.SetWaitFormDescription(I.AppResMsg.GetString("msgProcesando"))
                 infoCancelacion.MotivoCancelacion = frmMotivos.GetMotive.ToString.Trim
 
                 cancelaModule = New CLS_CancelacionCFDI
@@ -303,7 +303,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
                 ' Reloaded after the request so the handled row leaves the pending list, even when
                 ' the notification failed.
-                xGridControl1.DataSource = LoadCancellations(False)
+                grdPersonas.DataSource = LoadCancellations(False)
 
 
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
@@ -339,11 +339,11 @@ Partial Public NotInheritable Class CancelacionResponseForm
         Me.Cursor = Cursors.WaitCursor
         Dim oSplash As New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(LORVAVEX.MINETRA.WinForms.WaitForm1), True, False)
         Try
-            Me.SetProgramMessage(I.AppMsg.GetString("msgProcesando"))
+            Me.SetProgramMessage(I.AppResMsg.GetString("msgProcesando"))
             Dim ltFolios As New List(Of Integer)
             Dim iFolioRow As Integer
-            For Each iFolioRow In xGridView1.GetSelectedRows()
-                If Not xGridView1.IsGroupRow(iFolioRow) Then
+            For Each iFolioRow In gridView.GetSelectedRows()
+                If Not gridView.IsGroupRow(iFolioRow) Then
                     ltFolios.Add(iFolioRow)
                 End If
             Next
@@ -360,7 +360,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
             iFolioRow = ltFolios(0)
             Dim iFolioIndex As Integer = iFolioRow
-            Dim sEmisor As String = xGridView1.GetRowCellValue(iFolioRow, If(Me.ObtenerTipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
+            Dim sEmisor As String = gridView.GetRowCellValue(iFolioRow, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.RFCEmisor.GetDescription).ToUpper, SatelliteModule.CampoGenericoComprobantesporRecibirCampos.RFCEmisor.GetDescription.ToUpper))
 
             ApplyProjectByRfc(sEmisor)
 
@@ -371,7 +371,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Dim oCancelacionBal As New CLS_FacturasCancelacion_BAL
             Dim infoCancelacion As New CLS_FacturasCancelacion_Info
 
-            Dim sUUIDKey As String = ((xGridView1.GetRowCellValue(ltFolios(0), SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper))).ToString
+            Dim sUUIDKey As String = ((gridView.GetRowCellValue(ltFolios(0), SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.UUID.GetDescription).ToUpper))).ToString
 
             infoCancelacion = oCancelacionBal.GetCancelacionInfo(sUUIDKey)
             If infoCancelacion Is Nothing Then
@@ -393,7 +393,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 Exit Sub
             End If
 
-            Dim sEmail As String = xGridView1.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor.GetDescription()).ToUpper).ToString
+            Dim sEmail As String = gridView.GetRowCellValue(iFolioIndex, SatelliteModule.CampoGenericoComprobantesporCancelarPropiedades(SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor, SatelliteModule.CampoGenericoComprobantesporCancelarCampos.EmailEmisor.GetDescription()).ToUpper).ToString
             If String.IsNullOrWhiteSpace(sEmail) Then
                 sEmail = FindSupplierEmail(infoCancelacion.RFCEmisor)
             End If
@@ -410,7 +410,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             If frmMotivos.ShowDialog = DialogResult.Yes Then
                 oSplash.ShowWaitForm()
                 oSplash.SetWaitFormCaption(Application.ProductName)
-                oSplash.SetWaitFormDescription(I.Msg.GetString("msgProcesando"))
+                oSplash.SetWaitFormDescription(I.AppResMsg.GetString("msgProcesando"))
                 infoCancelacion.MotivoCancelacion = frmMotivos.GetMotive.ToString.Trim
 
                 cancelaModule = New CLS_CancelacionCFDI
@@ -436,7 +436,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 End Try
 
                 ' Reloaded so the rejected request leaves the pending list.
-                xGridControl1.DataSource = LoadCancellations(False)
+                grdPersonas.DataSource = LoadCancellations(False)
 
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
                 If String.IsNullOrWhiteSpace(sMsgEspecial) Then

@@ -214,7 +214,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
                         Dim ocPObs As New Satelites.Facturak.Business.CLS_gMaestraObservaciones_BAL
 
-                        Dim oGeneralConfigBal As CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL = New Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
+                        Dim oGeneralConfigBal As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL = New Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
 
                         BooksGeneralConfig = oGeneralConfigBal.LoadGeneralConfiguracion
 

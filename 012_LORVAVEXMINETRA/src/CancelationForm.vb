@@ -20,7 +20,7 @@ Public NotInheritable Class CancelationForm
         ' The handler is attached once, so the single BackgroundTask reports to this form for its
         ' whole lifetime.
         AddHandler BackgroundTask.GralCallBack, AddressOf OnBackgroundCallback
-        WithLoadingFader = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.WaitCursor, DevExpress.Utils.HorzAlignment.Default)
+        WithLoadingFader = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.LoadingImage, DevExpress.Utils.HorzAlignment.Default)
 
     End Sub
 

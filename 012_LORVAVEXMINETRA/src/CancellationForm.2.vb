@@ -91,7 +91,7 @@ Partial Public NotInheritable Class CancellationForm
             SetViewMode(0)
             Try
                 FormNameBarStaticItem.Caption = Name
-                _loadingSplash = New CTRL_LoadingSplash(Me, CTRL_LoadingSplash.eLoadingType.Clock, HorzAlignment.Center)
+                _loadingSplash = New CTRL_LoadingSplash(Me, CTRL_LoadingSplash.eLoadingType.LoadingImage, HorzAlignment.Center)
 
                 _backgroundCallback = New CLS_BackgroundCallBack()
                 AddHandler _backgroundCallback.GralCallBack, AddressOf HandleBackgroundResponse

@@ -281,7 +281,7 @@ Public NotInheritable Class CancellationMenuOptions
 
                 If oCanCHK = 1 OrElse oCanCHK = 0 Then
                     FormRespuesta = New CancelacionResponseForm
-                    FormRespuesta.SetCancelationType(oCanCHK)
+                    FormRespuesta.TipoCancelacion = oCanCHK
                     SatelliteModule.RunSingleInstance(FormRespuesta)
                 End If
             Else

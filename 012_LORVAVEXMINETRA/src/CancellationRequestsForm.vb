@@ -61,7 +61,7 @@ Partial Public Class CancellationRequestsForm
                 Me.bEnableEvents = False
                 Me.Cursor = Cursors.WaitCursor
                 Me.FormNameBarStaticItem.Caption = Me.Name
-                Me.ctrlSplashWait = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.WidgetCircle, DevExpress.Utils.HorzAlignment.Default)
+                Me.ctrlSplashWait = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.LoadingImage, DevExpress.Utils.HorzAlignment.Default)
                 Me.bgndSaveCall = New LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack()
                 AddHandler Me.bgndSaveCall.GralCallBack, AddressOf GeneraFacturas
 

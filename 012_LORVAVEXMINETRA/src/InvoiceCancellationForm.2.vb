@@ -77,7 +77,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' Which column supplies the value depends on TipoCancelacion: Pendiente reads one
                 ' column and every other type reads the other. The same choice picks the
                 ' SatelliteKind below.
-                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
+                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
 
                 Me.ActivateProjectByRfc(GUID)
 
@@ -90,7 +90,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' whatever the open shows.
                 If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
 
-                SatelliteModule.OpenSatelliteDocument(FolderID, sTabla, CInt(nIdComp), If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
+                SatelliteModule.OpenSatelliteDocument(FolderID, sTabla, CInt(nIdComp), If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
 
             Catch ex As Exception
                 If SplashScreenManager1.IsSplashFormVisible Then
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Dim Row As Integer = rowList(0)
 
 
-                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
+                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
                 Dim sTabla As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
                 ' Unlike CancelSelectedInvoices, the id is converted here, so a bad value fails
                 ' before project activation.
@@ -170,7 +170,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Dim FolderID As New Dictionary(Of SatelliteModule.SatelliteKind, Integer)
                 FolderID.Add(SatelliteModule.SatelliteKind.Guardata, GeneralConfiguraciones.IdGuardataProject)
 
-                Dim strXML As String = SatelliteModule.GetSatelliteXml(FolderID, sTabla, nIdComp, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
+                Dim strXML As String = SatelliteModule.GetSatelliteXml(FolderID, sTabla, nIdComp, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
 
                 ' The wait form is closed before ShowDialog so it does not cover the modal viewer.
                 If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
@@ -243,7 +243,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Dim Row As Integer = rowList(0)
 
 
-                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
+                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
                 Dim sTabla As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
                 Dim nIdComp As Integer = CInt(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354076677)))
 
@@ -254,7 +254,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Dim FolderID As New Dictionary(Of SatelliteModule.SatelliteKind, Integer)
                 FolderID.Add(SatelliteModule.SatelliteKind.Guardata, GeneralConfiguraciones.IdGuardataProject)
 
-                Dim strXML As String = SatelliteModule.GetCancelledAcknowledgement(FolderID, sTabla, nIdComp, If(Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
+                Dim strXML As String = SatelliteModule.GetCancelledAcknowledgement(FolderID, sTabla, nIdComp, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, SatelliteModule.SatelliteKind.ValidaNet, SatelliteModule.SatelliteKind.Facturak), True)
 
                 ' The wait form is closed before the modal viewer opens.
                 If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()

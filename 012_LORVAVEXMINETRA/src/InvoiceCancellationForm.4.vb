@@ -343,12 +343,12 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                 'Si la solicitud de cancelación no tiene más de 72 horas
                                 If DateDiff(DateInterval.Hour, lDtFechaPolizadoStart, Date.Now) <= 72 Then
                                     'Obtenemos la información de facturak
-                                    Dim lStrTypeOfCancelNameCol As String = CStr(lShToGroupByClmComentarios.Rows(lInRowIndex).Item(If(ko() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
+                                    Dim lStrTypeOfCancelNameCol As String = CStr(lShToGroupByClmComentarios.Rows(lInRowIndex).Item(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
                                                                                  Global.ResourceStrings.a(-1354072793),
                                                                                  Global.ResourceStrings.a(-1354072725))))
                                     ActivateProjectByRfc(lStrTypeOfCancelNameCol)
                                     'Obtenemos el BAL del Entity Object
-                                    Dim lBalFacturaElectronica As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL
+                                    Dim lBalFacturaElectronica As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
                                     Dim lBalComprobante As New CLS_ComprobanteBAL
 
                                     Dim lGeneralConfigInfo As CLS_GeneralConfigInfo = lBalFacturaElectronica.LoadGeneralConfiguracion()

@@ -55,7 +55,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                     ' it is rejected here. One dated April is not, and falls to
                                     ' the Else branch.
                                     If (lastDateMonth <= currentDateMonth - CancelConfig.GeneralConfig.RejectPrevious) Then
-                                        psTipoComprobante = CStr(dt.Rows(i)(If(ColumnasGrid = CLS_FacturasCancelacion_Info.eTipoCancelacion.CancelacionSAT, "tipo_comprobante", "tipo_comprobante")))
+                                        psTipoComprobante = CStr(dt.Rows(i)(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.Cancelacion, "tipo_comprobante", "tipo_comprobante")))
                                         ActivateProjectByRfc(psTipoComprobante)
                                         Dim _GeneralConfigBAL As CLS_GeneralConfigBAL = New CLS_GeneralConfigBAL()
                                         _GeneralConfigBAL.LoadGeneralConfiguracion()
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                                 ' left pending.
                                                 If DateDiff(DateInterval.Hour, fechaEmision, DateTime.Now) >= CancelConfig.GeneralConfig.RejectAfterHours Then
                                                     If DateDiff(DateInterval.Hour, fechaEmision, DateTime.Now) <= 72 Then
-                                                        psTipoComprobante = CStr(dt.Rows(i)(If(ColumnasGrid = CLS_FacturasCancelacion_Info.eTipoCancelacion.CancelacionSAT, "tipo_comprobante", "tipo_comprobante")))
+                                                        psTipoComprobante = CStr(dt.Rows(i)(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.Cancelacion, "tipo_comprobante", "tipo_comprobante")))
                                                         ActivateProjectByRfc(psTipoComprobante)
                                                         Dim _GeneralConfigBAL As CLS_GeneralConfigBAL = New CLS_GeneralConfigBAL()
                                                         _GeneralConfigBAL.LoadGeneralConfiguracion()

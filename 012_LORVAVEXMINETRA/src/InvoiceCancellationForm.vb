@@ -94,6 +94,8 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     ''' one.
     ''' </summary>
     Private _initialized As Boolean
+    ''' <summary>Whether the option opened the window in automatic mode (its second parameter).</summary>
+    Private _automaticMode As Boolean
 
 #End Region
 
@@ -103,9 +105,22 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
         ' This runs before InitializeComponent, so every control field declared above is still
         ' Nothing at this point; the call must not touch any of them.
-        Me.SplashScreenManager(False)
+        Me.SetAutomaticMode(False)
         ' Llamada necesaria para el diseñador.
         Me.InitializeComponent()
+    End Sub
+
+#End Region
+
+#Region " Options "
+
+    ''' <summary>The kind of cancellation the window shows (0 issued, 1 received), set by the option that opens it.</summary>
+    Public Sub SetCancelationType(ByVal Value As CLS_FacturasCancelacion_Info.eTipoCancelacion)
+        _cancellationType = Value
+    End Sub
+
+    Public Sub SetAutomaticMode(ByVal Value As Boolean)
+        _automaticMode = Value
     End Sub
 
 #End Region

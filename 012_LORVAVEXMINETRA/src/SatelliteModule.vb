@@ -562,4 +562,33 @@ Friend Module SatelliteModule
         End Try
     End Function
 
+    ''' <summary>
+    ''' The columns of the cancellation requests' grid that the response window reads (the fields of
+    ''' the FacturasCancelacion book), each with its column name as its description.
+    ''' </summary>
+    Public Enum CampoGenericoComprobantesporCancelarCampos
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.RFCEmisor)> RFCEmisor
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.UUID)> UUID
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.FolioNumber)> Folio
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.EmailEmisor)> EmailEmisor
+    End Enum
+
+    ''' <summary>The same columns of the received vouchers' requests.</summary>
+    Public Enum CampoGenericoComprobantesporRecibirCampos
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.RFCEmisor)> RFCEmisor
+    End Enum
+
+    ''' <summary>The grid's column name of a field: its description.</summary>
+    Public Function CampoGenericoComprobantesporCancelarPropiedades(ByVal Campo As CampoGenericoComprobantesporCancelarCampos, ByVal Descripcion As String) As String
+        Return Descripcion
+    End Function
+
+    ''' <summary>The text of an enumeration value's Description attribute, or its name when it has none.</summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function GetDescription(ByVal Value As [Enum]) As String
+        Dim Field As Reflection.FieldInfo = Value.GetType().GetField(Value.ToString())
+        Dim Attribute As System.ComponentModel.DescriptionAttribute = If(Field Is Nothing, Nothing, CType(System.Attribute.GetCustomAttribute(Field, GetType(System.ComponentModel.DescriptionAttribute)), System.ComponentModel.DescriptionAttribute))
+        Return If(Attribute Is Nothing, Value.ToString(), Attribute.Description)
+    End Function
+
 End Module

@@ -8,6 +8,12 @@ Namespace My.Resources
     Friend Module Resources
 
         Friend ReadOnly Property ResourceManager As New Global.System.Resources.ResourceManager("LORVAVEX.MINETRA.Resources", GetType(Resources).Assembly)
+        ''' <summary>The same resources, as the windows' code reads its messages by name (I.AppResMsg).</summary>
+        Friend ReadOnly Property AppResMsg As Global.System.Resources.ResourceManager
+            Get
+                Return ResourceManager
+            End Get
+        End Property
 
         Friend Property Culture As Global.System.Globalization.CultureInfo
 
