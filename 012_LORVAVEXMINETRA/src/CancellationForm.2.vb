@@ -115,13 +115,13 @@ Partial Public NotInheritable Class CancellationForm
                 Select Case GetCancelationType()
 
                     Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
-                        grvTabla.ViewCaption = "Facturas por Cancelar"
+                        GridView1.ViewCaption = "Facturas por Cancelar"
 
                         gcProveedor.GroupIndex = 0
                         gcProveedor.Group()
 
                     Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
-                        grvTabla.ViewCaption = "Cancelaciones solicitadas"
+                        GridView1.ViewCaption = "Cancelaciones solicitadas"
 
                         gcCliente.GroupIndex = 0
                         gcCliente.Group()
@@ -158,9 +158,9 @@ Partial Public NotInheritable Class CancellationForm
 
                 Next
 
-                TrabajoBindingSource.DataSource = LoadCancellations(True)
-                If Not TrabajoBindingSource.DataSource Is Nothing Then
-                    Dim data As DataTable = TryCast(TrabajoBindingSource.DataSource, DataTable)
+                GridControl1.DataSource = LoadCancellations(True)
+                If Not GridControl1.DataSource Is Nothing Then
+                    Dim data As DataTable = TryCast(GridControl1.DataSource, DataTable)
                     If Not data Is Nothing Then
                         For Each row As DataRow In data.Rows
 
@@ -191,7 +191,7 @@ Partial Public NotInheritable Class CancellationForm
                 ' loads with its default layout.
                 Try
                     Dim xtraGridControlBAL As New CLS_xtraGridControl
-                    xtraGridControlBAL.RestoreDevexpressLayout(Name, GetCancelationType(), grvTabla)
+                    xtraGridControlBAL.RestoreDevexpressLayout(Name, GetCancelationType(), GridView1)
 
                 Catch : End Try
             Catch ex As Exception
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class CancellationForm
                 ' This is filled only for GENERADOR. For PROVEEDOR it stays empty and is not used.
                 Dim asociacionUUIDporRFC As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))
                 If (GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente) Then
-                    Dim data As DataTable = TryCast(TrabajoBindingSource.DataSource, DataTable)
+                    Dim data As DataTable = TryCast(GridControl1.DataSource, DataTable)
                     If (data Is Nothing OrElse data.Rows.Count <= 0) Then
                         If xwaitSplashManager.IsSplashFormVisible Then
                             xwaitSplashManager.CloseWaitForm()
@@ -240,10 +240,10 @@ Partial Public NotInheritable Class CancellationForm
 
                     ' GetSelectedRows yields row handles, and group rows are dropped. listId
                     ' therefore holds handles of data rows only, not record IDs.
-                    Dim selectedRows As Integer() = grvTabla.GetSelectedRows()
+                    Dim selectedRows As Integer() = GridView1.GetSelectedRows()
                     For i As Integer = 0 To selectedRows.Length - 1
                         Dim currentRow = selectedRows(i)
-                        If Not grvTabla.IsGroupRow(currentRow) Then listId.Add(currentRow)
+                        If Not GridView1.IsGroupRow(currentRow) Then listId.Add(currentRow)
                     Next
 
                     If listId.Count <= 0 Then
@@ -256,10 +256,10 @@ Partial Public NotInheritable Class CancellationForm
                     End If
 
                     For Each identifier As Integer In listId
-                        Dim xid As Integer = grvTabla.GetRowCellValue(identifier, colID.Name.ToUpper())
-                        Dim xclient As String = grvTabla.GetRowCellValue(identifier, xtraTabCliente.Name.ToUpper())
-                        Dim xse As String = grvTabla.GetRowCellValue(identifier, xtraTabSubEmpresa.Name.ToUpper())
-                        Dim rfc As String = grvTabla.GetRowCellValue(identifier, xtraTabCFDI.Name.ToUpper())
+                        Dim xid As Integer = GridView1.GetRowCellValue(identifier, colID.Name.ToUpper())
+                        Dim xclient As String = GridView1.GetRowCellValue(identifier, xtraTabCliente.Name.ToUpper())
+                        Dim xse As String = GridView1.GetRowCellValue(identifier, xtraTabSubEmpresa.Name.ToUpper())
+                        Dim rfc As String = GridView1.GetRowCellValue(identifier, xtraTabCFDI.Name.ToUpper())
 
                         ' A single selected row whose ID is not 6 aborts the whole query before
                         ' the provider is contacted. No row is queried, including the valid ones.
@@ -273,7 +273,7 @@ Partial Public NotInheritable Class CancellationForm
                             Return
                         End If
 
-                        Dim subempresaUUID As String = grvTabla.GetRowCellValue(identifier, xtraTabUUID.Name.ToUpper()).ToString()
+                        Dim subempresaUUID As String = GridView1.GetRowCellValue(identifier, xtraTabUUID.Name.ToUpper()).ToString()
 
                         ' Selected UUIDs are grouped by RFC so that each project later receives
                         ' only its own. Duplicates are kept.
@@ -335,8 +335,8 @@ Partial Public NotInheritable Class CancellationForm
 
                 ' The data is reloaded once, after every project has been queried. The flag is
                 ' True only for PROVEEDOR, whereas the load always passes True.
-                TrabajoBindingSource.DataSource = LoadCancellations(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
-                grvTabla.BestFitColumns()
+                GridControl1.DataSource = LoadCancellations(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
+                GridView1.BestFitColumns()
                 xtraTabCFDI.Text = "Resultado consulta en ERP " & ReadLastVerify()
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()
@@ -394,10 +394,10 @@ Partial Public NotInheritable Class CancellationForm
 
                 Dim listId As New List(Of Integer)()
 
-                Dim selectedRows As Integer() = grvTabla.GetSelectedRows()
+                Dim selectedRows As Integer() = GridView1.GetSelectedRows()
                 For i As Integer = 0 To selectedRows.Length - 1
                     Dim currentRow = selectedRows(i)
-                    If Not grvTabla.IsGroupRow(currentRow) Then listId.Add(currentRow)
+                    If Not GridView1.IsGroupRow(currentRow) Then listId.Add(currentRow)
                 Next
 
                 If listId.Count <= 0 Then
@@ -424,9 +424,9 @@ Partial Public NotInheritable Class CancellationForm
                 xwaitSplashManager.SetWaitFormDescription("")
 
                 Dim selectedRow As Integer = listId(0)
-                Dim uuid As String = CStr(grvTabla.GetRowCellValue(selectedRow, xtraTabUUID.Name.ToUpper()))
-                Dim documentId As String = CStr(grvTabla.GetRowCellValue(selectedRow, ""))
-                Dim rfc As String = CStr(grvTabla.GetRowCellValue(selectedRow, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper()))
+                Dim uuid As String = CStr(GridView1.GetRowCellValue(selectedRow, xtraTabUUID.Name.ToUpper()))
+                Dim documentId As String = CStr(GridView1.GetRowCellValue(selectedRow, ""))
+                Dim rfc As String = CStr(GridView1.GetRowCellValue(selectedRow, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper()))
                 ' The project for the row's RFC is selected before the document is opened. The RFC
                 ' column follows the same type rule as the load.
                 SelectProject(rfc)

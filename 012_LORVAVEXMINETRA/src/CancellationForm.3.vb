@@ -54,8 +54,8 @@ Partial Public NotInheritable Class CancellationForm
             selectedsIDs = New List(Of Integer)
             ' GetSelectedRows can return group-row handles, so only data rows are kept. Exactly
             ' one data row must remain for the steps below.
-            For Each aRowHandle As Integer In gvXMLS.GetSelectedRows()
-                If Not gvXMLS.IsGroupRow(aRowHandle) Then selectedsIDs.Add(aRowHandle)
+            For Each aRowHandle As Integer In GridView1.GetSelectedRows()
+                If Not GridView1.IsGroupRow(aRowHandle) Then selectedsIDs.Add(aRowHandle)
             Next
 
             'Si en selectedsIDs no hay ningún elemento...
@@ -80,11 +80,11 @@ Partial Public NotInheritable Class CancellationForm
             ' Column names are upper-cased. Egresos reads the UUID column and every other type
             ' reads UUID_Timbrado_Por_Sat, so this choice must match the satellite kind chosen
             ' below.
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
-            Dim _RFC As String = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.RFCProveedor.ToUpper())
+            Dim _UUID As String = GridView1.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _RFC As String = GridView1.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.RFCProveedor.ToUpper())
             ' The cell is an Object converted to Integer. An empty or non-numeric cell throws
             ' here, and the outer Catch shows that error.
-            Dim _IdGuadata As Integer = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.IDGuardata.ToUpper())
+            Dim _IdGuadata As Integer = GridView1.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.IDGuardata.ToUpper())
 
 
             SelectProject(_UUID)
@@ -135,8 +135,8 @@ Partial Public NotInheritable Class CancellationForm
             ' Se obtiene la factura seleccionada
             Dim selectedsIDs As List(Of Integer)
             selectedsIDs = New List(Of Integer)
-            For Each aRowHandle As Integer In gvXMLS.GetSelectedRows()
-                If Not gvXMLS.IsGroupRow(aRowHandle) Then selectedsIDs.Add(aRowHandle)
+            For Each aRowHandle As Integer In GridView1.GetSelectedRows()
+                If Not GridView1.IsGroupRow(aRowHandle) Then selectedsIDs.Add(aRowHandle)
             Next
 
             'Si en selectedsIDs no hay ningún elemento...
@@ -156,9 +156,9 @@ Partial Public NotInheritable Class CancellationForm
 
             ' Se obtienen los datos necesarios
             Dim selectedRowHandle As Integer = selectedsIDs(0)
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
-            Dim _RFC As String = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.RFCProveedor.ToUpper())
-            Dim _IdGuadata As Integer = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.IDGuardata.ToUpper())
+            Dim _UUID As String = GridView1.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _RFC As String = GridView1.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.RFCProveedor.ToUpper())
+            Dim _IdGuadata As Integer = GridView1.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.IDGuardata.ToUpper())
 
 
             SelectProject(_UUID)
@@ -203,10 +203,10 @@ Partial Public NotInheritable Class CancellationForm
             ' Se obtiene la factura seleccionada
             Dim selectedsIDs As List(Of Integer) = New List(Of Integer)
             ' Group rows are skipped, so the action needs exactly one data row.
-            Dim _selectedRows As Int32() = gvXMLS.GetSelectedRows
+            Dim _selectedRows As Int32() = GridView1.GetSelectedRows
             For Each iRow As Int32 In _selectedRows
                 Dim rowHandle As Integer = iRow
-                If Not gvXMLS.IsGroupRow(rowHandle) Then selectedsIDs.Add(rowHandle)
+                If Not GridView1.IsGroupRow(rowHandle) Then selectedsIDs.Add(rowHandle)
             Next
 
             'Si en selectedsIDs no hay ningún elemento...
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class CancellationForm
             Dim selectedRowHandle As Integer = selectedsIDs(0)
 
             ' Se obtienen los datos necesarios
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _UUID As String = GridView1.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
             SelectProject(_UUID)
 
             Dim _generalConfig As CLS_GeneralConfigInfo = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion()
@@ -236,7 +236,7 @@ Partial Public NotInheritable Class CancellationForm
             ' The cancellation record is looked up by the supplier RFC cell of the selected row,
             ' not by the UUID. ToString on a missing cell value throws, and the outer Catch
             ' reports it.
-            cancelacionInfo = cfdCancelacionBal.GetCancelacionInfo((gvXMLS.GetRowCellValue(selectedsIDs(0), StringsCancelaNETWinExe.RFCProveedor.ToUpper())).ToString)
+            cancelacionInfo = cfdCancelacionBal.GetCancelacionInfo((GridView1.GetRowCellValue(selectedsIDs(0), StringsCancelaNETWinExe.RFCProveedor.ToUpper())).ToString)
 
             If (cancelacionInfo Is Nothing) Then
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
@@ -266,7 +266,7 @@ Partial Public NotInheritable Class CancellationForm
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
             'Verifica si se tiene un email registrado de la falla
             Dim email As String = String.Empty
-            email = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.EMAIL_EMISOR.ToUpper()).ToString
+            email = GridView1.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.EMAIL_EMISOR.ToUpper()).ToString
             ' The e-mail in the grid row is used first. When it is blank, the address is looked up
             ' by the issuer RFC. The user can still edit it in the dialog, and the value is read
             ' back from dlg.email afterwards.
@@ -314,7 +314,7 @@ Partial Public NotInheritable Class CancellationForm
                 End Try
 
                 'Refrescar la vista
-                gcComprobantes.DataSource = LoadCancellations(False)
+                GridControl1.DataSource = LoadCancellations(False)
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
                 ' The grid has already been reloaded at this point, even if notification failed,
                 ' so the row shows the outcome of the acceptance.
@@ -348,10 +348,10 @@ Partial Public NotInheritable Class CancellationForm
             SetProgramMessage("Leyendo factura...")
             ' Se obtiene la factura seleccionada
             Dim selectedsIDs As List(Of Integer) = New List(Of Integer)
-            Dim _selectedRows As Int32() = gvXMLS.GetSelectedRows
+            Dim _selectedRows As Int32() = GridView1.GetSelectedRows
             For Each iRow As Int32 In _selectedRows
                 Dim rowHandle As Integer = iRow
-                If Not gvXMLS.IsGroupRow(rowHandle) Then selectedsIDs.Add(rowHandle)
+                If Not GridView1.IsGroupRow(rowHandle) Then selectedsIDs.Add(rowHandle)
             Next
 
             'Si en selectedsIDs no hay ningún elemento...
@@ -371,7 +371,7 @@ Partial Public NotInheritable Class CancellationForm
             Dim selectedRowHandle As Integer = selectedsIDs(0)
 
             ' Se obtienen los datos necesarios
-            Dim _UUID As String = gvXMLS.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
+            Dim _UUID As String = GridView1.GetRowCellValue(selectedRowHandle, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, StringsCancelaNETWinExe.UUID.ToUpper(), StringsCancelaNETWinExe.UUID_Timbrado_Por_Sat.ToUpper()))
             SelectProject(_UUID)
 
             Dim _generalConfig As CLS_GeneralConfigInfo = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion()
@@ -379,7 +379,7 @@ Partial Public NotInheritable Class CancellationForm
             Dim oComprobanteBAL As New CLS_ComprobanteBAL()
             Dim cfdCancelacionBal As New CLS_FacturasCancelacion_BAL()
             Dim cancelacionInfo As New CLS_FacturasCancelacion_Info()
-            cancelacionInfo = cfdCancelacionBal.GetCancelacionInfo((gvXMLS.GetRowCellValue(selectedsIDs(0), StringsCancelaNETWinExe.RFCProveedor.ToUpper())).ToString)
+            cancelacionInfo = cfdCancelacionBal.GetCancelacionInfo((GridView1.GetRowCellValue(selectedsIDs(0), StringsCancelaNETWinExe.RFCProveedor.ToUpper())).ToString)
 
             If (cancelacionInfo Is Nothing) Then
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
@@ -405,7 +405,7 @@ Partial Public NotInheritable Class CancellationForm
 
             'Verifica si se tiene un email registrado de la falla
             Dim email As String = String.Empty
-            email = gvXMLS.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.EMAIL_EMISOR.ToUpper()).ToString
+            email = GridView1.GetRowCellValue(selectedRowHandle, StringsCancelaNETWinExe.EMAIL_EMISOR.ToUpper()).ToString
             ' The grid e-mail is used first, with a fallback to the address found by issuer RFC.
             ' The dialog may change it before sending.
             If (String.IsNullOrWhiteSpace(email)) Then email = FindSupplierEmail(cancelacionInfo.RFCEmisor)
@@ -442,7 +442,7 @@ Partial Public NotInheritable Class CancellationForm
                 End Try
 
                 'Refrescar la vista
-                gcComprobantes.DataSource = LoadCancellations(False)
+                GridControl1.DataSource = LoadCancellations(False)
                 If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
                 ' The grid was reloaded above whether or not the notification succeeded.
                 If String.IsNullOrWhiteSpace(ermsg) Then

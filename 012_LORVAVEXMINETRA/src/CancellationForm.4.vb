@@ -24,13 +24,13 @@ Partial Public NotInheritable Class CancellationForm
         Dim _Hora As Date
 
         Try
-            If String.IsNullOrWhiteSpace(_mainGridView.GetRowCellValue(e.RowHandle, "HoraInicioCanc".ToUpper).ToString) Then
+            If String.IsNullOrWhiteSpace(GridView1.GetRowCellValue(e.RowHandle, "HoraInicioCanc".ToUpper).ToString) Then
                 e.Appearance.BackColor = Color.Salmon
                 e.Appearance.BackColor2 = Color.SeaShell
             End If
 
-            If CInt(_mainGridView.GetRowCellValue(e.RowHandle, "estcancelacion".ToUpper)) = 6 Then
-                _Facha = CDate(_mainGridView.GetRowCellValue(e.RowHandle, "HoraInicioCanc".ToUpper))
+            If CInt(GridView1.GetRowCellValue(e.RowHandle, "estcancelacion".ToUpper)) = 6 Then
+                _Facha = CDate(GridView1.GetRowCellValue(e.RowHandle, "HoraInicioCanc".ToUpper))
                 _Hora = Now
 
                 ' The test is inclusive. A request started at 09:00 turns yellow at exactly 09:00
@@ -41,8 +41,8 @@ Partial Public NotInheritable Class CancellationForm
 
                     ' The warning is written only into an empty message cell, so repeated repaints
                     ' do not overwrite a message from the background run.
-                    If String.IsNullOrWhiteSpace(_mainGridView.GetRowCellValue(e.RowHandle, "Mssg").ToString) Then
-                        _mainGridView.SetRowCellValue(e.RowHandle, "Mssg", "La cancelación se encuentra en un Estatus que no ha cambiado en mas de 24 horas, por favor vuelva a consultar su estatus")
+                    If String.IsNullOrWhiteSpace(GridView1.GetRowCellValue(e.RowHandle, "Mssg").ToString) Then
+                        GridView1.SetRowCellValue(e.RowHandle, "Mssg", "La cancelación se encuentra en un Estatus que no ha cambiado en mas de 24 horas, por favor vuelva a consultar su estatus")
                     End If
                 End If
             End If
@@ -52,10 +52,10 @@ Partial Public NotInheritable Class CancellationForm
     End Sub
 
     Private Sub ToggleFindPanel(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
-        If _mainGridView.IsFindPanelVisible Then
-            _mainGridView.HideFindPanel()
+        If GridView1.IsFindPanelVisible Then
+            GridView1.HideFindPanel()
         Else
-            _mainGridView.ShowFindPanel()
+            GridView1.ShowFindPanel()
         End If
     End Sub
 
@@ -66,8 +66,8 @@ Partial Public NotInheritable Class CancellationForm
     Private Sub LimitRowSelection(sender As Object, e As DevExpress.Data.SelectionChangedEventArgs)
         Try
             If e.Action = CollectionChangeAction.Add Then
-                For Each rowHandler As Integer In _mainGridView.GetSelectedRows
-                    If Not (rowHandler = e.ControllerRow) Then _mainGridView.UnselectRow(rowHandler)
+                For Each rowHandler As Integer In GridView1.GetSelectedRows
+                    If Not (rowHandler = e.ControllerRow) Then GridView1.UnselectRow(rowHandler)
                 Next
             End If
         Catch exc As Exception
@@ -163,7 +163,7 @@ Partial Public NotInheritable Class CancellationForm
             Dim obj_xtGrid As New CLS_xtraGridControl
             ' The layout is saved per form name and cancellation type, so each type keeps its own
             ' layout. Failures are ignored so the form can always close.
-            obj_xtGrid.SaveDevexpressLayout(Me.Name, CStr(GetCancelationType()), _mainGridView)
+            obj_xtGrid.SaveDevexpressLayout(Me.Name, CStr(GetCancelationType()), GridView1)
         Catch
         End Try
     End Sub
@@ -286,13 +286,13 @@ Partial Public NotInheritable Class CancellationForm
             For Each _dcustomColumn As DataColumn In _ds.Tables("Invoices.Cancelacion.Resumen").Columns
                 ' Any table column not yet in the grid is added hidden, so it can be shown later
                 ' without changing the designer.
-                If _mainGridView.Columns.ColumnByFieldName(_dcustomColumn.ColumnName) Is Nothing Then
+                If GridView1.Columns.ColumnByFieldName(_dcustomColumn.ColumnName) Is Nothing Then
                     Dim _gridcolumn As GridColumn = New GridColumn
 
                     _gridcolumn.FieldName = _dcustomColumn.ColumnName
                     _gridcolumn.Caption = _dcustomColumn.Caption
                     _gridcolumn.Visible = False
-                    _mainGridView.Columns.Add(_gridcolumn)
+                    GridView1.Columns.Add(_gridcolumn)
                 End If
             Next
 

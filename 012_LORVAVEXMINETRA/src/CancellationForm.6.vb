@@ -34,10 +34,10 @@ Partial Public NotInheritable Class CancellationForm
             ' groups.
             Me._groupedFields.Clear()
 
-            xtraGridControl.DataSource = LoadCancellations(True)
+            GridControl1.DataSource = LoadCancellations(True)
 
-            If Not xtraGridControl.DataSource Is Nothing Then
-                Dim dtbFacturas As DataTable = TryCast(xtraGridControl.DataSource, DataTable)
+            If Not GridControl1.DataSource Is Nothing Then
+                Dim dtbFacturas As DataTable = TryCast(GridControl1.DataSource, DataTable)
                 If dtbFacturas IsNot Nothing Then
                     For Each dr As DataRow In dtbFacturas.Rows
                         ' The issuer column depends on the cancellation type: Factura uses

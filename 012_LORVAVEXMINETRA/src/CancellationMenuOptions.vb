@@ -41,7 +41,7 @@ Public NotInheritable Class CancellationMenuOptions
                 PC_CancelacionRespuesta()
             Case PV_CANCELACION_CHK
                 PV_CancelacionCHK()
-            Case PR_CONFIGURACION
+            Case CancellationOptionKeys.PR_CONFIGURACION
                 PR_Configuracion()
             Case PRC_CFDI_RESPUESTA
                 PRC_RevisarRespuestasProveedores()
@@ -59,7 +59,7 @@ Public NotInheritable Class CancellationMenuOptions
                 PC_CancelacionSecundaria()
             Case PR_CFDI_ESTATUS
                 ShowCfdiStatus()
-            Case PC_DETALLE
+            Case CancellationOptionKeys.PC_DETALLE
                 PC_Detalle()
             Case PR_PAC_SETUP
                 PR_PACSetup()
@@ -123,9 +123,9 @@ Public NotInheritable Class CancellationMenuOptions
         Dim formCancelacion As Object
 
         ' The general configuration is reloaded into the global gGeneralConfig on every call, so
-        ' the version check sees current settings. CFDI4 opens xFEC260010 and every other version
+        ' the version check sees current settings. CFDI 4.0 opens xFEC260010 and every other version
         ' opens xFEC240011.
-        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4 Then
+        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
             formCancelacion = New xFEC260010
         Else
             formCancelacion = New xFEC240011
@@ -135,13 +135,13 @@ Public NotInheritable Class CancellationMenuOptions
     End Sub
 
     ''' <summary>
-    ''' Same as ShowCfdiInvoice except for the form used for CFDI4, xFEC240012.
+    ''' Same as ShowCfdiInvoice except for the form used for CFDI 4.0, xFEC240012.
     ''' </summary>
     Public Sub ShowCfdiInvoiceAlt()
         gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
         Dim formCancelacion As Object
 
-        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4 Then
+        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
             formCancelacion = New xFEC240012
         Else
             formCancelacion = New xFEC240011

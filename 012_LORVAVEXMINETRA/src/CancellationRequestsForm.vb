@@ -272,8 +272,8 @@ Partial Public Class CancellationRequestsForm
 
                     If drItems IsNot Nothing Then
                         If drItems.Length > 0 Then
-                            drItems.Item(0)("Resultado") = e.Response.MssgGral
-                            drItems.Item(0)("EstatusCancelacion") = e.Response.StrValue
+                            drItems(0)("Resultado") = e.Response.MssgGral
+                            drItems(0)("EstatusCancelacion") = e.Response.StrValue
 
 
                             Me.RequestsGrid.RefreshDataSource()

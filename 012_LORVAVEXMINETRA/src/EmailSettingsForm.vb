@@ -240,7 +240,7 @@ Public NotInheritable Class EmailSettingsForm
                 Return False
             End If
 
-            If [GLOBAL].CONFIG.LicenseSerial <> "FreeVersion7171909" AndAlso String.IsNullOrWhiteSpace(Me.PasswordTextBox.Text) Then
+            If LORVAVEX.EVRERA.[GLOBAL].CONFIG.LicenseSerial <> "FreeVersion7171909" AndAlso String.IsNullOrWhiteSpace(Me.PasswordTextBox.Text) Then
                 Me.ServerTextBox.Focus()
                 MessageBox.Show("Debe indicar la contraseña de correo saliente.", "", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False

@@ -37,11 +37,11 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.SetProgramMessage("Especificando múltiples filas")
                 Dim rowList As New List(Of Integer)
 
-                Dim selRows As Integer() = _invoiceGrid.GetSelectedRows
+                Dim selRows As Integer() = GridView1.GetSelectedRows
                 ' Group rows have handles of their own and are left out, so only data rows count
                 ' toward the one-row rule.
                 For Each rowHandle As Integer In selRows
-                    If _invoiceGrid.IsGroupRow(rowHandle) = False Then
+                    If GridView1.IsGroupRow(rowHandle) = False Then
                         rowList.Add(rowHandle)
                     End If
                 Next
@@ -69,15 +69,15 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 SplashScreenManager1.SetWaitFormDescription("Por favor espere mientras se procesa su solicitud.")
 
                 Dim Row As Integer = rowList(0)
-                Dim sTabla As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
+                Dim sTabla As String = CStr(Me.GridView1.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
                 ' The id is read as text and converted with CInt at the call. A non-numeric value
                 ' or DBNull raises an error, which ends in the exception message below.
-                Dim nIdComp As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354076677)))
+                Dim nIdComp As String = CStr(Me.GridView1.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354076677)))
 
                 ' Which column supplies the value depends on TipoCancelacion: Pendiente reads one
                 ' column and every other type reads the other. The same choice picks the
                 ' SatelliteKind below.
-                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
+                Dim GUID As String = CStr(Me.GridView1.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
 
                 Me.ActivateProjectByRfc(GUID)
 
@@ -132,9 +132,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.SetProgramMessage("Especificando múltiples filas")
                 Dim rowList As New List(Of Integer)
 
-                Dim selRows As Integer() = _invoiceGrid.GetSelectedRows
+                Dim selRows As Integer() = GridView1.GetSelectedRows
                 For Each rowHandle As Integer In selRows
-                    If _invoiceGrid.IsGroupRow(rowHandle) = False Then
+                    If GridView1.IsGroupRow(rowHandle) = False Then
                         rowList.Add(rowHandle)
                     End If
                 Next
@@ -157,11 +157,11 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Dim Row As Integer = rowList(0)
 
 
-                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
-                Dim sTabla As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
+                Dim GUID As String = CStr(Me.GridView1.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
+                Dim sTabla As String = CStr(Me.GridView1.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
                 ' Unlike CancelSelectedInvoices, the id is converted here, so a bad value fails
                 ' before project activation.
-                Dim nIdComp As Integer = CInt(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354076677)))
+                Dim nIdComp As Integer = CInt(Me.GridView1.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354076677)))
 
                 Me.ActivateProjectByRfc(GUID)
 
@@ -218,9 +218,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.SetProgramMessage("Especificando múltiples filas")
                 Dim rowList As New List(Of Integer)
 
-                Dim selRows As Integer() = _invoiceGrid.GetSelectedRows
+                Dim selRows As Integer() = GridView1.GetSelectedRows
                 For Each rowHandle As Integer In selRows
-                    If _invoiceGrid.IsGroupRow(rowHandle) = False Then
+                    If GridView1.IsGroupRow(rowHandle) = False Then
                         rowList.Add(rowHandle)
                     End If
                 Next
@@ -243,9 +243,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Dim Row As Integer = rowList(0)
 
 
-                Dim GUID As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
-                Dim sTabla As String = CStr(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
-                Dim nIdComp As Integer = CInt(Me._invoiceGrid.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354076677)))
+                Dim GUID As String = CStr(Me.GridView1.GetRowCellValue(Row, If(Me._cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, Global.ResourceStrings.GetString(-1354072793), Global.ResourceStrings.GetString(-1354072725))))
+                Dim sTabla As String = CStr(Me.GridView1.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354075489)))
+                Dim nIdComp As Integer = CInt(Me.GridView1.GetRowCellValue(Row, Global.ResourceStrings.GetString(-1354076677)))
 
                 Me.ActivateProjectByRfc(GUID)
 
@@ -328,13 +328,13 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     ''' </summary>
     Private Sub ApplyRowStyle(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowStyleEventArgs)
         Try
-            If String.IsNullOrWhiteSpace(Me._invoiceGrid.GetRowCellValue(e.RowHandle, Global.ResourceStrings.GetString(-1354072793).ToUpper).ToString) Then
+            If String.IsNullOrWhiteSpace(Me.GridView1.GetRowCellValue(e.RowHandle, Global.ResourceStrings.GetString(-1354072793).ToUpper).ToString) Then
                 e.Appearance.BackColor = Color.Salmon
                 e.Appearance.BackColor2 = Color.SeaShell
             End If
 
-            If CInt(Me._invoiceGrid.GetRowCellValue(e.RowHandle, "Estatus".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
-                Dim FechaSolicitud As Date = CDate(Me._invoiceGrid.GetRowCellValue(e.RowHandle, "FECHASOLICITUD".ToUpper))
+            If CInt(Me.GridView1.GetRowCellValue(e.RowHandle, "Estatus".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
+                Dim FechaSolicitud As Date = CDate(Me.GridView1.GetRowCellValue(e.RowHandle, "FECHASOLICITUD".ToUpper))
                 Dim FechaProxReintento = Now
 
                 Dim tsProxReintento As TimeSpan
@@ -358,8 +358,8 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                     e.Appearance.BackColor2 = Color.Red
                     ' INFO is written only while it is blank. The first message set for a row
                     ' stays until something else clears it.
-                    If String.IsNullOrWhiteSpace(Me._invoiceGrid.GetRowCellValue(e.RowHandle, "INFO").ToString) Then
-                        Me._invoiceGrid.SetRowCellValue(e.RowHandle, "INFO", "Ha lanzado la petición de ya se pasó el término de 72 horas para el Aviso.")
+                    If String.IsNullOrWhiteSpace(Me.GridView1.GetRowCellValue(e.RowHandle, "INFO").ToString) Then
+                        Me.GridView1.SetRowCellValue(e.RowHandle, "INFO", "Ha lanzado la petición de ya se pasó el término de 72 horas para el Aviso.")
                     End If
                 Else
 
@@ -375,9 +375,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                             e.Appearance.BackColor2 = Color.LightYellow
                         End If
 
-                        If String.IsNullOrWhiteSpace(Me._invoiceGrid.GetRowCellValue(e.RowHandle, "INFO").ToString) Then
+                        If String.IsNullOrWhiteSpace(Me.GridView1.GetRowCellValue(e.RowHandle, "INFO").ToString) Then
                             tsRegCto = FechaInicioRegCto.Subtract(Now)
-                            Me._invoiceGrid.SetRowCellValue(e.RowHandle, "INFO", String.Format("El estatus del documento está en proceso, falta cancelar: {0} horas para que el Aviso este vigente.", CInt(tsRegCto.TotalHours)))
+                            Me.GridView1.SetRowCellValue(e.RowHandle, "INFO", String.Format("El estatus del documento está en proceso, falta cancelar: {0} horas para que el Aviso este vigente.", CInt(tsRegCto.TotalHours)))
                         End If
                     End If
                 End If
@@ -388,10 +388,10 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     End Sub
 
     Private Sub ToggleFindPanel(sender As Object, e As ItemClickEventArgs)
-        If Me._invoiceGrid.IsFindPanelVisible Then
-            Me._invoiceGrid.HideFindPanel()
+        If Me.GridView1.IsFindPanelVisible Then
+            Me.GridView1.HideFindPanel()
         Else
-            Me._invoiceGrid.ShowFindPanel()
+            Me.GridView1.ShowFindPanel()
         End If
     End Sub
 
@@ -406,11 +406,11 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             ' UnselectRow raises this event again with a Remove action. This check skips those
             ' calls, so the loop does not run again for them.
             If e.Action = ComponentModel.CollectionChangeAction.Add Then
-                Dim selectedRows As Integer() = _invoiceGrid.GetSelectedRows()
+                Dim selectedRows As Integer() = GridView1.GetSelectedRows()
                 For i As Integer = 0 To selectedRows.Length - 1
                     Dim tmp As Integer = selectedRows(i)
                     If tmp <> e.ControllerRow Then
-                        _invoiceGrid.UnselectRow(tmp)
+                        GridView1.UnselectRow(tmp)
                     End If
                 Next
             End If

@@ -26,8 +26,8 @@ Partial Public NotInheritable Class InvoiceCancellationForm
         Dim CursorPrevious = Me.Cursor
         Me.Cursor = Cursors.WaitCursor
         Try
-            If Me.BindingSourceMain Is Nothing OrElse Me.BindingSourceMain.DataSource Is Nothing Then Exit Sub
-            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(Me.BindingSourceMain)
+            If Me.GridControl1 Is Nothing OrElse Me.GridControl1.DataSource Is Nothing Then Exit Sub
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(Me.GridControl1)
         Catch ex As Exception
             MessageBox.Show(String.Format("Ocurrió un error al exportar a Excel. Error: {0}", ex.Message),
             "CancelaNET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -88,9 +88,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                     ' Outside production, the grid is grouped by SAT status at the top level. This
                     ' runs once per project that returned a table.
                     If Not FacConfig.CFDIEnProduccion Then
-                        Me.GridViewMain.Columns(LORVAVEX.MINETRA.CoreFoundation.eBook.Reports.COL_ESTATUS_SAT).Visible = True
-                        Me.GridViewMain.Columns(LORVAVEX.MINETRA.CoreFoundation.eBook.Reports.COL_ESTATUS_SAT).Group()
-                        Me.GridViewMain.Columns(LORVAVEX.MINETRA.CoreFoundation.eBook.Reports.COL_ESTATUS_SAT).GroupIndex = 0
+                        Me.GridView1.Columns(LORVAVEX.MINETRA.CoreFoundation.eBook.Reports.COL_ESTATUS_SAT).Visible = True
+                        Me.GridView1.Columns(LORVAVEX.MINETRA.CoreFoundation.eBook.Reports.COL_ESTATUS_SAT).Group()
+                        Me.GridView1.Columns(LORVAVEX.MINETRA.CoreFoundation.eBook.Reports.COL_ESTATUS_SAT).GroupIndex = 0
                     End If
 
                     For Each row As DataRow In ResultangTbl.Rows

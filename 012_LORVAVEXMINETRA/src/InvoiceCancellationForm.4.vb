@@ -320,13 +320,13 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             lSsManager.SetWaitFormDescription(Global.ResourceStrings.a(-1354088393))
 
 
-            Dim lShToGroupByClmComentarios As DataTable = TryCast(vT56a().DataSource, DataTable)
+            Dim lShToGroupByClmComentarios As DataTable = TryCast(GridControl1.DataSource, DataTable)
 
             If Not lShToGroupByClmComentarios Is Nothing AndAlso lShToGroupByClmComentarios.Rows.Count > 0 Then
                 Dim lInRowIndexLimit As Integer = lShToGroupByClmComentarios.Rows.Count - 1
                 For lInRowIndex As Integer = 0 To lInRowIndexLimit
 
-                    If Not vT56b().IsGroupRow(lInRowIndex) Then
+                    If Not GridView1.IsGroupRow(lInRowIndex) Then
                         ' Rows with a null value in this column are skipped.
                         If lShToGroupByClmComentarios.Rows(lInRowIndex)(Global.ResourceStrings.a(-1354072605)) IsNot DBNull.Value Then
 
@@ -404,7 +404,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
                 ' The grid is reloaded once after all rows so accepted requests show their new
                 ' status.
-                vT56a().DataSource = GetCancelationTable(False)
+                GridControl1.DataSource = GetCancelationTable(False)
 
             End If
 

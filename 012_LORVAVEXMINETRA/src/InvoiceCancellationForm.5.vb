@@ -30,13 +30,13 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 splash.ShowWaitForm()
                 splash.SetWaitFormCaption("Facturas pendientes de reachazar")
                 splash.SetWaitFormDescription("Buscando facturas")
-                Dim pendientesCancelar As DataTable = TryCast(verGridControl.DataSource, DataTable)
+                Dim pendientesCancelar As DataTable = TryCast(GridControl1.DataSource, DataTable)
                 dt = pendientesCancelar
                 If dt IsNot Nothing Then
                     If dt.Rows.Count > 0 Then
                         limiteRows = dt.Rows.Count - 1
                         For i As Integer = 0 To limiteRows
-                            If verGridView.IsGroupRow(i) = False Then
+                            If GridView1.IsGroupRow(i) = False Then
                                 If dt.Rows(i)("cancelacion_pendiente_rechazar") IsNot DBNull.Value Then
                                     lastDate = DateTime.Parse(CStr(dt.Rows(i)("cancelacion_pendiente_rechazar")))
                                     Dim fechaEmision As DateTime = DateTime.Parse(CStr(dt.Rows(i)("fecha_emision")))
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                 End If
                             End If
                         Next
-                        verGridControl.DataSource = GetCancelationTable(False)
+                        GridControl1.DataSource = GetCancelationTable(False)
                     End If
                 End If
             End If
@@ -187,11 +187,11 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             Dim SeleccionadosCancelar As List(Of String)
             Dim i As Integer
             Dim indexRow As Integer = Nothing
-            Dim indexes As Integer() = verGridView.GetSelectedRows()
+            Dim indexes As Integer() = GridView1.GetSelectedRows()
             For i = 0 To indexes.Length - 1
                 indexRow = indexes(i)
                 ' Group rows carry no invoice cells and are skipped.
-                If verGridView.IsGroupRow(indexRow) = False Then
+                If GridView1.IsGroupRow(indexRow) = False Then
 
                     GeneraCancelacionGroup.Add(indexRow)
                 End If
@@ -209,19 +209,19 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' non-numeric text raises an error that the Catch below wraps. Rows in any other
                 ' status are dropped without a message, and if none remain the dialog is not
                 ' opened.
-                If CDbl(verGridView.GetRowCellDisplayText(valor, "idestatus_cancelacion".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
-                    SeleccionadosCancelar.Add(Convert.ToString(verGridView.GetRowCellDisplayText(valor, "UUID")))
+                If CDbl(GridView1.GetRowCellDisplayText(valor, "idestatus_cancelacion".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
+                    SeleccionadosCancelar.Add(Convert.ToString(GridView1.GetRowCellDisplayText(valor, "UUID")))
                 End If
             Next
 
             If (Not SeleccionadosCancelar Is Nothing) AndAlso SeleccionadosCancelar.Count > 0 Then
                 Dim verMotivoCancelacion As New CancellationRequestsForm
-                verMotivoCancelacion.SetSelectedUuids(SeleccionadosCancelar)
-                verMotivoCancelacion.SetIsBusy(sendMail)
+                verMotivoCancelacion.SelectedUuids = SeleccionadosCancelar
+                verMotivoCancelacion.IsBusy = sendMail
                 ' The dialog is modal, and the grid is reloaded after it closes, whatever the user
                 ' did in it.
                 verMotivoCancelacion.ShowDialog()
-                verGridControl.DataSource = GetCancelationTable(True)
+                GridControl1.DataSource = GetCancelationTable(True)
             End If
         Catch ex As Exception
             Throw New Exception(String.Format("Ocurrió un error al Rechazar la factura.{0}", ex.Message))
