@@ -260,15 +260,15 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
             Dim sMsgPregunta As String = String.Format(I.AppResMsg.GetString("msgMotivoEmitirCancelarCFDI"), infoCancelacion.FolioSerie, infoCancelacion.FolioNumber, infoCancelacion.RFCEmisor)
             Dim frmMotivos = New CancellationReasonForm
-            frmMotivos.VendorEmail = sEmail
-            frmMotivos.CancelID = sMsgPregunta
+            frmMotivos.email = sEmail
+            frmMotivos.NotificaMensaje = sMsgPregunta
             ' Any result other than Yes leaves the request untouched. Finally still resets the
             ' cursor and the event flag.
             If frmMotivos.ShowDialog = DialogResult.Yes Then
                 oSplash.ShowWaitForm()
                 oSplash.SetWaitFormCaption(Application.ProductName)
                 oSplash.SetWaitFormDescription(I.AppResMsg.GetString("msgProcesando"))
-                infoCancelacion.MotivoCancelacion = frmMotivos.GetMotive.ToString.Trim
+                infoCancelacion.MotivoCancelacion = frmMotivos.razoncancelacion().ToString.Trim
 
                 cancelaModule = New CLS_CancelacionCFDI
                 ' The module is prepared before AceptarCancelacion. An exception from that call
@@ -288,13 +288,13 @@ Partial Public NotInheritable Class CancelacionResponseForm
                     ' Recipients are the address entered in the dialog. When a configuration with
                     ' a non-empty AdminEmail is loaded, that address is appended after the
                     ' comma-and-space separator.
-                    infoCancelacion.EmailEmisor = frmMotivos.GetFromEmail
+                    infoCancelacion.EmailEmisor = frmMotivos.email
                     If (_cancelConfig IsNot Nothing AndAlso Not String.IsNullOrEmpty(_cancelConfig.GeneralConfig.AdminEmail)) Then
                         infoCancelacion.EmailEmisor &= Constants.cCommaBlankSpace & _cancelConfig.GeneralConfig.AdminEmail
                     End If
 
                     ' False marks this notice as an acceptance. RejectCancellation passes True.
-                    cancelaModule.NotificarRespuestaAProveedor(infoCancelacion, False, frmMotivos.GetMotive)
+                    cancelaModule.NotificarRespuestaAProveedor(infoCancelacion, False, frmMotivos.razoncancelacion())
                 Catch nex As Exception
                     ' Concatenating onto Nothing yields just the message, so sMsgEspecial is
                     ' non-blank only when the notification failed.
@@ -405,13 +405,13 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' notification flow are otherwise the same.
             Dim sMsgPregunta As String = String.Format(I.AppResMsg.GetString("msgMotivoEmitirRechazoCFDI"), infoCancelacion.FolioSerie, infoCancelacion.FolioNumber, infoCancelacion.RFCEmisor)
             Dim frmMotivos = New CancellationReasonForm
-            frmMotivos.VendorEmail = sEmail
-            frmMotivos.CancelID = sMsgPregunta
+            frmMotivos.email = sEmail
+            frmMotivos.NotificaMensaje = sMsgPregunta
             If frmMotivos.ShowDialog = DialogResult.Yes Then
                 oSplash.ShowWaitForm()
                 oSplash.SetWaitFormCaption(Application.ProductName)
                 oSplash.SetWaitFormDescription(I.AppResMsg.GetString("msgProcesando"))
-                infoCancelacion.MotivoCancelacion = frmMotivos.GetMotive.ToString.Trim
+                infoCancelacion.MotivoCancelacion = frmMotivos.razoncancelacion().ToString.Trim
 
                 cancelaModule = New CLS_CancelacionCFDI
                 InitializeInvoiceFunctions(cancelaModule)
@@ -424,13 +424,13 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 sMsgEspecial = Nothing
 
                 Try
-                    infoCancelacion.EmailEmisor = frmMotivos.GetFromEmail
+                    infoCancelacion.EmailEmisor = frmMotivos.email
                     If (_cancelConfig IsNot Nothing AndAlso Not String.IsNullOrEmpty(_cancelConfig.GeneralConfig.AdminEmail)) Then
                         infoCancelacion.EmailEmisor &= Constants.cCommaBlankSpace & _cancelConfig.GeneralConfig.AdminEmail
                     End If
 
                     ' True marks this notice as a rejection.
-                    cancelaModule.NotificarRespuestaAProveedor(infoCancelacion, True, frmMotivos.GetMotive)
+                    cancelaModule.NotificarRespuestaAProveedor(infoCancelacion, True, frmMotivos.razoncancelacion())
                 Catch nex As Exception
                     sMsgEspecial &= nex.Message
                 End Try

@@ -17,7 +17,7 @@ Partial Public NotInheritable Class CancellationForm
     Private Function RefreshCancellationView()
         Try
 
-            GetCaptionLayoutItem().Text = "Descargando Datos de la Fecha: " + ReadLastVerify()
+            CaptionLayoutItem.Text = "Descargando Datos de la Fecha: " + ReadLastVerify()
             If Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
                 Dim oCancelacionCFDI As New CLS_CancelacionCFDI
                 Me.AttachInterfaces(oCancelacionCFDI)
@@ -62,7 +62,7 @@ Partial Public NotInheritable Class CancellationForm
             Try
                 ' The saved layout is stored per form name and cancellation type. A failed restore
                 ' is ignored so the loaded data stays on screen.
-                Call New CLS_xtraGridControl().RestoreDevexpressLayout(Me.Name, CStr(Me.GetCancelationType()), GetGridLayoutItem())
+                Call New CLS_xtraGridControl().RestoreDevexpressLayout(Me.Name, CStr(Me.GetCancelationType()), GridLayoutItem)
             Catch
                 'Continuar
             End Try

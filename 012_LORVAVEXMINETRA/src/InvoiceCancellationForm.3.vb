@@ -276,7 +276,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
             blIsEmitidosBook = ObjBusBook.ChkifBookExists(V33.EMITIDOSBOOK)
 
-            Dim graphEntObj As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo = Nothing
+            Dim graphEntObj As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo = Nothing
 
             ObjBusBook.ConnectionString = ConnStringProject
 

@@ -196,7 +196,7 @@ Friend Module SatelliteModule
                             If MOD_Funciones.GetSatelliteAlert(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, "Satelital AuditaNET") Is Nothing Then
                                 Dim AuditaBAL As New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL()
                                 AuditaBAL.gMaestraDAL = New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CLS_gMaestraSAT_DAL()
-                                Dim gMaestra As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo = AuditaBAL.GetEntityObjectByUUID(UUID, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                                Dim gMaestra As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo = AuditaBAL.GetEntityObjectByUUID(UUID, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
                                 If Not gMaestra Is Nothing Then
 
                                     Dim oReportBAL = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL()

@@ -47,6 +47,11 @@ Public NotInheritable Class CLS_FacturaPreview
         Return file
     End Function
 
+    ''' <summary>Preview of a CBB voucher (printed with its two-dimensional bar code): its printed format.</summary>
+    Public Shared Sub ShowPreviewCBB(ByVal comprobante As CLS_ComprobanteInfo)
+        ShowPreviewPDF(comprobante, False)
+    End Sub
+
 End Class
 
 ''' <summary>The invoice operations of the programs' lists.</summary>

@@ -12,6 +12,8 @@ Public NotInheritable Class Constants
     Public Const Version33 As String = "3.3"
     ''' <summary>The payroll complement's version.</summary>
     Public Const Version12 As String = "1.2"
+    ''' <summary>The separator of a list of mail addresses.</summary>
+    Public Const cCommaBlankSpace As String = ", "
 
     ' Guardata's books of the components of a receipt.
     Public Const I_NB_COMPO_TAX As String = "I_NB_COMPO_TAX"
