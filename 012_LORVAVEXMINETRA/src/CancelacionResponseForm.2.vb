@@ -80,7 +80,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         gridView.ViewCaption = "Bandeja de Documentos Recibidos"
                         BBR_OP_CancelarCFDI_Cliente.GroupIndex = 0
                         BBR_OP_CancelarCFDI_Cliente.Group()
-                        RBB_COP_Nuevo.Visibility = BarItemVisibility.Never
+                        BarNuevo.Visibility = BarItemVisibility.Never
                 End Select
 
                 ' This is the floor value, so if every project returns Nothing the caption shows
@@ -98,7 +98,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         End If
                     End If
                 Next
-                LBI_CaptionExpirateTime.Text = My.Resources.TXT_ValidezLicenciaPPC & MaxDate2
+                LabelControl1.Text = My.Resources.TXT_ValidezLicenciaPPC & MaxDate2
 
 
                 ' The open-document button is shown only for received documents.
@@ -340,7 +340,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         End If
                     End If
                 Next
-                LBI_CaptionExpirateTime.Text = My.Resources.TXT_ValidezLicenciaPPC & MaxDate
+                LabelControl1.Text = My.Resources.TXT_ValidezLicenciaPPC & MaxDate
 
 
                 If WaitForm.IsSplashFormVisible Then WaitForm.CloseWaitForm()
@@ -362,7 +362,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
     End Sub
 
 
-    Private Sub RBI_ItemSaveAll_Click(sender As Object, e As ItemClickEventArgs)
+    Private Sub RBI_ItemSaveAll_Click(sender As Object, e As ItemClickEventArgs) Handles RBI_ItemSaveAll.ItemClick
         If Me.bEnableEvents Then
             'Deshabilitar eventos.
             Me.bEnableEvents = False

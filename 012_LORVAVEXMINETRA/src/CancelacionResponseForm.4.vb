@@ -40,7 +40,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' cancellation time, measured against local Now. For example, a row cancelled at 09:00
             ' turns yellow from 09:00 the next day on. These colors are set after the salmon
             ' check, so an overdue accepted row shows yellow even when it also lacks data.
-            If CInt(gridView.GetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354075393).ToUpper())) = CInt(eStatus.Aceptado) Then
+            If CInt(gridView.GetRowCellValue(e.RowHandle, ResourceStrings.GetString(-1354075393).ToUpper())) = CInt(LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.AceptacionCancelacion) Then
                 Dim HoraCancelacion As Date = gridView.GetRowCellValue(e.RowHandle,
                     ResourceStrings.GetString(-1354075637).ToUpper())
                 Dim HoraActual = Now
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
         Me.Cursor = Cursors.WaitCursor
         Try
             If Me.grdPersonas IsNot Nothing AndAlso Me.grdPersonas.DataSource IsNot Nothing Then _
-                CLS_Excel.ExportAndOpenExcelFile(grdPersonas)
+                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(grdPersonas)
         Catch ex As Exception
             MessageBox.Show(String.Format(ResourceStrings.GetString(-1354083652), ex.Message), ResourceStrings.GetString(-1354089608), MessageBoxButtons.OK,
                 MessageBoxIcon.Exclamation)
@@ -173,7 +173,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             Dim dxLayout As New CLS_xtraGridControl
             ' The layout is stored under the form name and ModuleId. Errors are swallowed so that
             ' closing the form is never blocked.
-            dxLayout.SaveDevexpressLayout(Me.Name, CStr(ModuleId), gridView)
+            dxLayout.SaveDevexpressLayout(Me.Name, CStr(Me.TipoCancelacion), gridView)
         Catch
         End Try
     End Sub
@@ -202,7 +202,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 ' Otherwise, only companies whose RFC has a non-empty entry are queried, and all
                 ' other companies add no rows.
                 If _groupedColumns Is Nothing OrElse _groupedColumns.Count <= 0 Then
-                    tblInfoCancelacion = oFacturasCancelacionBAL.GetCancelacionesPendientes(ModuleId, bRecargaAutomatica)
+                    tblInfoCancelacion = oFacturasCancelacionBAL.GetCancelacionesPendientes(Me.TipoCancelacion, bRecargaAutomatica)
                 ElseIf _groupedColumns.ContainsKey(itemEmpresa.RFC) AndAlso _groupedColumns(itemEmpresa.RFC) IsNot Nothing AndAlso _groupedColumns(itemEmpresa.RFC).Count > 0 Then
                     tblInfoCancelacion = oFacturasCancelacionBAL.GetCancelaciones(_groupedColumns(itemEmpresa.RFC))
                 End If
@@ -293,12 +293,12 @@ Partial Public NotInheritable Class CancelacionResponseForm
         _cancelConfig = New CLS_CancelacionConfig_Info
         _cancelConfig.ProjectsConfig = New List(Of CancelacionConfigProjectsConfig)
         _cancelConfig.ProjectsConfig.Add(New CancelacionConfigProjectsConfig() With _
-                                              {.RFC = infoCompania.Rfc, .ProjectId = CInt(CONFIG.ProjectCode)})
+                                              {.RFC = infoCompania.Rfc, .ProjectId = CInt(LORVAVEX.EVRERA.[GLOBAL].CONFIG.ProjectCode)})
         _cancelConfig = _cancelConfig.LoadOrSaveFromFile(String.Format(ResourceStrings.GetString(-1354095009), _configFilePath))
         If _cancelConfig.ProjectsConfig.Count <= 1 Then
             _cancelConfig.ProjectsConfig.Clear()
             _cancelConfig.ProjectsConfig.Add(New CancelacionConfigProjectsConfig() With _
-                                                  {.RFC = infoCompania.Rfc, .ProjectId = CInt(CONFIG.ProjectCode)})
+                                                  {.RFC = infoCompania.Rfc, .ProjectId = CInt(LORVAVEX.EVRERA.[GLOBAL].CONFIG.ProjectCode)})
         End If
         ' Attemps is reset to 0 only when more than one company is configured.
         If _cancelConfig.ProjectsConfig.Count > 1 Then _cancelConfig.GeneralConfig.Attemps = 0
@@ -332,7 +332,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             If p Is Nothing Then p = licServ.GetProject(projectId)
 
             If p IsNot Nothing AndAlso p.Id > 0 Then
-                With CONFIG
+                With LORVAVEX.EVRERA.[GLOBAL].CONFIG
                     .DbSystem = p.EbookDatabase
                     .DbEstuder = p.EstuderDatabase
                     .DbPass = p.PasswordDatabase

@@ -69,6 +69,9 @@ Partial Public NotInheritable Class CancelacionResponseForm
         Me.RibbonPage1 = New DevExpress.XtraBars.Ribbon.RibbonPage()
         Me.RibbonPageGroup1 = New DevExpress.XtraBars.Ribbon.RibbonPageGroup()
         Me.BarButtonRefrescar = New DevExpress.XtraBars.BarButtonItem()
+        Me.RBI_ItemSaveAll = New DevExpress.XtraBars.BarButtonItem()
+        Me.RNBB_Agrupar = New DevExpress.XtraGrid.Columns.GridColumn()
+        Me.BBR_OP_CancelarCFDI_Cliente = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.RibbonPageGroup2 = New DevExpress.XtraBars.Ribbon.RibbonPageGroup()
         Me.BarNuevo = New DevExpress.XtraBars.BarSubItem()
         Me.BarNuevoAux = New DevExpress.XtraBars.BarButtonItem()
@@ -111,6 +114,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
         Me.RibbonControl.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.BarNuevoPorAplicacion, Me.BarButtonPreliquidaciones, Me.BarButtonLiquidaEmpleado, Me.BarButtonMarcaRefrescarEnvio, Me.BarButtonRefrescar, Me.BarButtonAnular, Me.BarNuevoAux, Me.BarNuevo, Me.BarButtonClientes})
         Me.RibbonControl.LargeImages = Me.LargeImageCollection
         Me.RibbonControl.MaxItemId = 27
+        Me.RibbonControl.Items.Add(Me.RBI_ItemSaveAll)
         Me.RibbonControl.Pages.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPage() {Me.RibbonPage1})
         Me.RibbonControl.Size = New System.Drawing.Size(790, 130)
         Me.RibbonControl.Toolbar.ShowCustomizeItem = False
@@ -432,6 +436,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
         'RibbonPageGroup1
         '
         Me.RibbonPageGroup1.ItemLinks.Add(Me.BarButtonRefrescar)
+        Me.RibbonPageGroup1.ItemLinks.Add(Me.RBI_ItemSaveAll)
         Me.RibbonPageGroup1.Name = "RibbonPageGroup1"
         Me.RibbonPageGroup1.Text = "Navegar"
         '
@@ -441,6 +446,25 @@ Partial Public NotInheritable Class CancelacionResponseForm
         Me.BarButtonRefrescar.Id = 21
         Me.BarButtonRefrescar.ImageOptions.LargeImageIndex = 5
         Me.BarButtonRefrescar.Name = "BarButtonRefrescar"
+        '
+        'RBI_ItemSaveAll
+        '
+        Me.RBI_ItemSaveAll.Caption = "Abrir documento"
+        Me.RBI_ItemSaveAll.Name = "RBI_ItemSaveAll"
+        '
+        'RNBB_Agrupar
+        '
+        Me.RNBB_Agrupar.Caption = "Emisor"
+        Me.RNBB_Agrupar.FieldName = "EMISOR"
+        Me.RNBB_Agrupar.Name = "RNBB_Agrupar"
+        Me.gridView.Columns.Add(Me.RNBB_Agrupar)
+        '
+        'BBR_OP_CancelarCFDI_Cliente
+        '
+        Me.BBR_OP_CancelarCFDI_Cliente.Caption = "Receptor"
+        Me.BBR_OP_CancelarCFDI_Cliente.FieldName = "RECEPTOR"
+        Me.BBR_OP_CancelarCFDI_Cliente.Name = "BBR_OP_CancelarCFDI_Cliente"
+        Me.gridView.Columns.Add(Me.BBR_OP_CancelarCFDI_Cliente)
         Me.BarButtonRefrescar.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.Large
         toolTipTitleItem100.Text = "Refrescar"
         toolTipItem100.LeftIndent = 6
@@ -728,4 +752,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
     Friend WithEvents Root As DevExpress.XtraLayout.LayoutControlGroup
     Friend WithEvents LayoutControlItem1 As DevExpress.XtraLayout.LayoutControlItem
     Friend WithEvents LayoutControlItem2 As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents RBI_ItemSaveAll As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents RNBB_Agrupar As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents BBR_OP_CancelarCFDI_Cliente As DevExpress.XtraGrid.Columns.GridColumn
 End Class

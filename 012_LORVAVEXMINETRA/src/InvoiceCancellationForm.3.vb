@@ -60,7 +60,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' Otherwise only projects whose RFC has a non-empty group are queried, and the
                 ' rest add no rows.
                 If _columnGroups Is Nothing OrElse _columnGroups.Count <= 0 Then
-                    ResultangTbl = ObjBusFacCancel.GetCancelacionesPendientes(GetSelectedStatus(), compnaySortedByRFC)
+                    ResultangTbl = ObjBusFacCancel.GetCancelacionesPendientes(_cancellationType, compnaySortedByRFC)
                 Else
 
                     If _columnGroups.ContainsKey(proj.RFC) _
