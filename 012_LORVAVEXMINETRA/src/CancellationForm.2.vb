@@ -195,7 +195,7 @@ Partial Public NotInheritable Class CancellationForm
 
                 Catch : End Try
             Catch ex As Exception
-                MessageBox.Show(String.Format("Error al cargar: {0}", ex.Message), MSG_eBookStudio,
+                MessageBox.Show(String.Format("Error al cargar: {0}", ex.Message), StringsCancelaNETWinExe.WMBanner,
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 Cursor = Cursors.Default
@@ -232,7 +232,7 @@ Partial Public NotInheritable Class CancellationForm
                             xwaitSplashManager.CloseWaitForm()
                         End If
 
-                        MessageBox.Show("No hay informaci" & ChrW(243) & "n identificada para ejecutar la consulta con el PAC.", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                        MessageBox.Show("No hay informaci" & ChrW(243) & "n identificada para ejecutar la consulta con el PAC.", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                         Return
                     End If
 
@@ -251,7 +251,7 @@ Partial Public NotInheritable Class CancellationForm
                             xwaitSplashManager.CloseWaitForm()
                         End If
 
-                        MessageBox.Show("No hay registros identificados para mandar a consultar a el PAC.", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                        MessageBox.Show("No hay registros identificados para mandar a consultar a el PAC.", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                         Return
                     End If
 
@@ -268,7 +268,7 @@ Partial Public NotInheritable Class CancellationForm
                             MessageBox.Show(String.Format("No es posible ejecutar la consulta sobre el siguiente documento: '{0}-{1}'" & vbNewLine & vbNewLine &
                                                           "Solo es posible ejecutar la acci" & ChrW(243) & "n con " &
                                                           "documentos a los que el PAC les haya devuelto una respuesta v" & ChrW(225) & "lida, recuerde ejecutar la acci" &
-                                                          ChrW(243) & "n que corresponda sobre facturas canceladas sin " & ChrW(237) & "tem asociado.", xclient, xse), MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                                                          ChrW(243) & "n que corresponda sobre facturas canceladas sin " & ChrW(237) & "tem asociado.", xclient, xse), StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
                             Return
                         End If
@@ -342,14 +342,14 @@ Partial Public NotInheritable Class CancellationForm
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                MessageBox.Show("Se actualizan los registros consultados correctamente", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                MessageBox.Show("Se actualizan los registros consultados correctamente", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
             Catch ex As Exception
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                MessageBox.Show(ex.Message, MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(ex.Message, StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 ' This runs after success, error or cancellation alike. Pending changes go to
                 ' RunExternalTool only when the upper-cased data source equals
@@ -405,7 +405,7 @@ Partial Public NotInheritable Class CancellationForm
                         xwaitSplashManager.CloseWaitForm()
                     End If
 
-                    MessageBox.Show("", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    MessageBox.Show("", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Return
                 End If
 
@@ -415,7 +415,7 @@ Partial Public NotInheritable Class CancellationForm
                         xwaitSplashManager.CloseWaitForm()
                     End If
 
-                    MessageBox.Show("", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    MessageBox.Show("", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Return
                 End If
 
@@ -448,7 +448,7 @@ Partial Public NotInheritable Class CancellationForm
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                MessageBox.Show(String.Format("", ex.Message), MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(String.Format("", ex.Message), StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()

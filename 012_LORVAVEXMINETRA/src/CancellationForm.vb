@@ -131,6 +131,20 @@ Partial Public NotInheritable Class CancellationForm
 
     Private _parameterValues As Dictionary(Of String, String)
     Private _currentProjectId As String
+
+    ''' <summary>The data source whose pending answers are handed to the external tool (its declaration is missing: it holds its name).</summary>
+    Private Const QUERY_LECTURA_MICROSIP As String = "QUERY_LECTURA_MICROSIP"
+
+    ''' <summary>The steps the sending of cancellation requests reports (their declarations are missing: each holds its name).</summary>
+    Private NotInheritable Class BackgroundWorkStep
+        Public Const Obteniendo_uuidEnviar As String = "Obteniendo_uuidEnviar"
+        Public Const Enviando_PeticionesCancelacion As String = "Enviando_PeticionesCancelacion"
+        Public Const Enviado_PeticionCancelacion As String = "Enviado_PeticionCancelacion"
+        Public Const Error_EnviarPeticionesCancelacion As String = "Error_EnviarPeticionesCancelacion"
+        Public Const Theme_Completed As String = "Theme_Completed"
+        Public Const Error_Theme As String = "Error_Theme"
+        Public Const Theme_Terminated As String = "Theme_Terminated"
+    End Class
 #End Region
 
 End Class
