@@ -746,7 +746,7 @@ Partial Public Class CLS_Cancelacion_BAL
                         CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.RespondiendoSolicitudes, .MssgGral = Literales.Proveedor, .MssgDet = _Cancelaciones_Info.UUID})
                         Dim Mensaje As String = ReponderSolicitud(CallBack, _Cancelaciones_Info, AceptacionSolicitudes, CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, CStr(Factura(Literales.MotivoDecline)), False)
                         If String.IsNullOrWhiteSpace(Mensaje) Then SolicitudesAProcesar.Add(_Cancelaciones_Info)
-                        NotificarResumenCancelacionResponsables(CStr(Factura(Literales.EmailEmisor)), dt)
+                        NotificarResumenCancelacionResponsables(CStr(Factura(Literales.EmailEmisor)), {Factura}.CopyToDataTable())
                         CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = Literales.Se_actualizo_el_estatus_de_la_solicitud, .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = dx})
                         CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = If(String.IsNullOrWhiteSpace(Mensaje), Literales.Se_actualizo_el_estatus_de_la_solicitud, Mensaje), .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = dx})
 
