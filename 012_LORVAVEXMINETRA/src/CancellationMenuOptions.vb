@@ -408,7 +408,7 @@ Public NotInheritable Class CancellationMenuOptions
                 Return
             End If
 
-            ' Only a request still En_Proceso can be answered. Any other status is refused before
+            ' Only a request still EnProceso can be answered. Any other status is refused before
             ' the user is asked.
             If oFacCanInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                 Windows.Forms.MessageBox.Show(My.Resources.CANCELACION_ESTATUS_INVALIDO, My.Resources.MESSAGE_CAPTION, MessageBoxButtons.OK, MessageBoxIcon.Information)
