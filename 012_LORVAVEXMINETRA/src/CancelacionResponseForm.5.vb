@@ -40,7 +40,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         Select Case status.ToUpper
                             Case TypeCFD.Gasto.ToString.ToUpper
                                 If v2022 Then
-                                    Dim oGasto As Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL = New CLS_gMaestraSAT_BAL()
+                                    Dim oGasto As LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL = New CLS_gMaestraSAT_BAL()
                                     Dim lstGastos = oGasto.GetEntityObjectsByUUID(uuid.UUID, New CLS_gMaestraSATFieldNames())
 
                                     If lstGastos IsNot Nothing Then
@@ -214,7 +214,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
                         Dim ocPObs As New Satelites.Facturak.Business.CLS_gMaestraObservaciones_BAL
 
-                        Dim oGeneralConfigBal As CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL = New Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
+                        Dim oGeneralConfigBal As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL = New Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
 
                         BooksGeneralConfig = oGeneralConfigBal.LoadGeneralConfiguracion
 
@@ -230,7 +230,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         Throw New Exception("No se encontró el comprobante en la base de datos.")
                     End If
 
-                    If oCancelado.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.CancelarEnProceso Then
+                    If oCancelado.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                         Throw New Exception("El comprobante no está listo para responder una solicitud de cancelación.")
                     End If
 

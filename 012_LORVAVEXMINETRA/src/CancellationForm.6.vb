@@ -17,8 +17,8 @@ Partial Public NotInheritable Class CancellationForm
     Private Function RefreshCancellationView()
         Try
 
-            GetCaptionLayoutItem().Text = "Descargando Datos de la Fecha: " + ReadLastVerify()
-            If Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.FacturaCFDI Then
+            CaptionLayoutItem.Text = "Descargando Datos de la Fecha: " + ReadLastVerify()
+            If Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
                 Dim oCancelacionCFDI As New CLS_CancelacionCFDI
                 Me.AttachInterfaces(oCancelacionCFDI)
                 ' A configured data source replaces auto-completion of the CFDI data.
@@ -34,15 +34,15 @@ Partial Public NotInheritable Class CancellationForm
             ' groups.
             Me._groupedFields.Clear()
 
-            xtraGridControl.DataSource = LoadCancellations(True)
+            GridControl1.DataSource = LoadCancellations(True)
 
-            If Not xtraGridControl.DataSource Is Nothing Then
-                Dim dtbFacturas As DataTable = TryCast(xtraGridControl.DataSource, DataTable)
+            If Not GridControl1.DataSource Is Nothing Then
+                Dim dtbFacturas As DataTable = TryCast(GridControl1.DataSource, DataTable)
                 If dtbFacturas IsNot Nothing Then
                     For Each dr As DataRow In dtbFacturas.Rows
                         ' The issuer column depends on the cancellation type: Factura uses
                         ' RFCEMISOR and every other type uses REP_FTE.
-                        Dim sRFC As String = dr.Item(If(Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Factura, "RFCEMISOR".ToUpper(), "REP_FTE".ToUpper())).ToString
+                        Dim sRFC As String = dr.Item(If(Me.GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, "RFCEMISOR".ToUpper(), "REP_FTE".ToUpper())).ToString
                         Dim sClave As String = dr.Item("clave".ToUpper()).ToString
 
                         ' Rows with a null or blank key are skipped. The same issuer's keys go
@@ -62,7 +62,7 @@ Partial Public NotInheritable Class CancellationForm
             Try
                 ' The saved layout is stored per form name and cancellation type. A failed restore
                 ' is ignored so the loaded data stays on screen.
-                Call New CLS_xtraGridControl().RestoreDevexpressLayout(Me.Name, CStr(Me.GetCancelationType()), GetGridLayoutItem())
+                Call New CLS_xtraGridControl().RestoreDevexpressLayout(Me.Name, CStr(Me.GetCancelationType()), GridLayoutItem)
             Catch
                 'Continuar
             End Try

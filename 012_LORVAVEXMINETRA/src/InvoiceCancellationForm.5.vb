@@ -30,13 +30,13 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 splash.ShowWaitForm()
                 splash.SetWaitFormCaption("Facturas pendientes de reachazar")
                 splash.SetWaitFormDescription("Buscando facturas")
-                Dim pendientesCancelar As DataTable = TryCast(verGridControl.DataSource, DataTable)
+                Dim pendientesCancelar As DataTable = TryCast(GridControl1.DataSource, DataTable)
                 dt = pendientesCancelar
                 If dt IsNot Nothing Then
                     If dt.Rows.Count > 0 Then
                         limiteRows = dt.Rows.Count - 1
                         For i As Integer = 0 To limiteRows
-                            If verGridView.IsGroupRow(i) = False Then
+                            If GridView1.IsGroupRow(i) = False Then
                                 If dt.Rows(i)("cancelacion_pendiente_rechazar") IsNot DBNull.Value Then
                                     lastDate = DateTime.Parse(CStr(dt.Rows(i)("cancelacion_pendiente_rechazar")))
                                     Dim fechaEmision As DateTime = DateTime.Parse(CStr(dt.Rows(i)("fecha_emision")))
@@ -55,7 +55,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                     ' it is rejected here. One dated April is not, and falls to
                                     ' the Else branch.
                                     If (lastDateMonth <= currentDateMonth - CancelConfig.GeneralConfig.RejectPrevious) Then
-                                        psTipoComprobante = CStr(dt.Rows(i)(If(ColumnasGrid = CLS_FacturasCancelacion_Info.eTipoCancelacion.CancelacionSAT, "tipo_comprobante", "tipo_comprobante")))
+                                        psTipoComprobante = CStr(dt.Rows(i)(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.Cancelacion, "tipo_comprobante", "tipo_comprobante")))
                                         ActivateProjectByRfc(psTipoComprobante)
                                         Dim _GeneralConfigBAL As CLS_GeneralConfigBAL = New CLS_GeneralConfigBAL()
                                         _GeneralConfigBAL.LoadGeneralConfiguracion()
@@ -63,10 +63,10 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                         ' When the lookup returns Nothing the row is skipped.
                                         Dim cancelacionSeleccionada As CLS_FacturasCancelacion_Info = New CLS_FacturasCancelacion_BAL().GetCancelacionInfo(dt.Rows(i)("UUID").ToString())
                                         If (cancelacionSeleccionada IsNot Nothing) Then
-                                            ' Only requests still in CFDICancel_Proveedor status
+                                            ' Only requests still in EnProceso status
                                             ' are rejected. Any other status leaves the row
                                             ' untouched.
-                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CFDICancel_Proveedor Then
+                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                                 splash.SetWaitFormCaption("Rechazando cancelacion")
                                                 splash.SetWaitFormDescription("Rechazando cancelacion")
                                                 cancelacionSeleccionada.MotivoCancelacion = "Solicitud de cancelacion fuera del periodo"
@@ -117,14 +117,14 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                                 ' left pending.
                                                 If DateDiff(DateInterval.Hour, fechaEmision, DateTime.Now) >= CancelConfig.GeneralConfig.RejectAfterHours Then
                                                     If DateDiff(DateInterval.Hour, fechaEmision, DateTime.Now) <= 72 Then
-                                                        psTipoComprobante = CStr(dt.Rows(i)(If(ColumnasGrid = CLS_FacturasCancelacion_Info.eTipoCancelacion.CancelacionSAT, "tipo_comprobante", "tipo_comprobante")))
+                                                        psTipoComprobante = CStr(dt.Rows(i)(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.Cancelacion, "tipo_comprobante", "tipo_comprobante")))
                                                         ActivateProjectByRfc(psTipoComprobante)
                                                         Dim _GeneralConfigBAL As CLS_GeneralConfigBAL = New CLS_GeneralConfigBAL()
                                                         _GeneralConfigBAL.LoadGeneralConfiguracion()
                                                         Dim _comprobanteBAL As CLS_ComprobanteBAL = New CLS_ComprobanteBAL()
                                                         Dim cancelacionSeleccionada As CLS_FacturasCancelacion_Info = New CLS_FacturasCancelacion_BAL().GetCancelacionInfo(dt.Rows(i)("UUID").ToString())
                                                         If (cancelacionSeleccionada IsNot Nothing) Then
-                                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CFDICancel_Proveedor Then
+                                                            If cancelacionSeleccionada.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                                                 splash.SetWaitFormCaption("Rechazando cancelacion")
                                                                 splash.SetWaitFormDescription("Rechazando cancelacion")
                                                                 cancelacionSeleccionada.MotivoCancelacion = "Solicitud de cancelacion fuera de periodo de aceptación"
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                 End If
                             End If
                         Next
-                        verGridControl.DataSource = GetCancelationTable(False)
+                        GridControl1.DataSource = GetCancelationTable(False)
                     End If
                 End If
             End If
@@ -177,7 +177,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     End Sub
 
     ''' <summary>
-    ''' Collects the selected non-group rows whose status is CFDICancel_Proveedor and opens the
+    ''' Collects the selected non-group rows whose status is EnProceso and opens the
     ''' rejection dialog for their UUIDs. sendMail is handed to SetIsBusy.
     ''' </summary>
     Private Sub OpenRejectionDialog(sendMail As Boolean)
@@ -187,11 +187,11 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             Dim SeleccionadosCancelar As List(Of String)
             Dim i As Integer
             Dim indexRow As Integer = Nothing
-            Dim indexes As Integer() = verGridView.GetSelectedRows()
+            Dim indexes As Integer() = GridView1.GetSelectedRows()
             For i = 0 To indexes.Length - 1
                 indexRow = indexes(i)
                 ' Group rows carry no invoice cells and are skipped.
-                If verGridView.IsGroupRow(indexRow) = False Then
+                If GridView1.IsGroupRow(indexRow) = False Then
 
                     GeneraCancelacionGroup.Add(indexRow)
                 End If
@@ -209,19 +209,19 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' non-numeric text raises an error that the Catch below wraps. Rows in any other
                 ' status are dropped without a message, and if none remain the dialog is not
                 ' opened.
-                If CDbl(verGridView.GetRowCellDisplayText(valor, "idestatus_cancelacion".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.CFDICancel_Proveedor Then
-                    SeleccionadosCancelar.Add(Convert.ToString(verGridView.GetRowCellDisplayText(valor, "UUID")))
+                If CDbl(GridView1.GetRowCellDisplayText(valor, "idestatus_cancelacion".ToUpper)) = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
+                    SeleccionadosCancelar.Add(Convert.ToString(GridView1.GetRowCellDisplayText(valor, "UUID")))
                 End If
             Next
 
             If (Not SeleccionadosCancelar Is Nothing) AndAlso SeleccionadosCancelar.Count > 0 Then
                 Dim verMotivoCancelacion As New CancellationRequestsForm
-                verMotivoCancelacion.SetSelectedUuids(SeleccionadosCancelar)
-                verMotivoCancelacion.SetIsBusy(sendMail)
+                verMotivoCancelacion.SelectedUuids = SeleccionadosCancelar
+                verMotivoCancelacion.IsBusy = sendMail
                 ' The dialog is modal, and the grid is reloaded after it closes, whatever the user
                 ' did in it.
                 verMotivoCancelacion.ShowDialog()
-                verGridControl.DataSource = GetCancelationTable(True)
+                GridControl1.DataSource = GetCancelationTable(True)
             End If
         Catch ex As Exception
             Throw New Exception(String.Format("Ocurrió un error al Rechazar la factura.{0}", ex.Message))
