@@ -82,7 +82,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         private CLS_FieldsImport_BAL _ConfigFields_BAL;
         private List<CLS_FieldsImport_Info> _ConfigFields;
 
-        private CLS_Book _BookBAL;
+        private LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book _BookBAL;
 
         private string ConnectionString;
 
@@ -156,7 +156,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             _ConfGeneralInfo = ConfGeneralBAL.GetGeneralConfigInfo();
             _ConfigFields_BAL = new CLS_FieldsImport_BAL() { ConnectionString = this.ConnectionString };
             _ConfigFields = _ConfigFields_BAL.GetFieldsByProduct("AuditaNet");
-            _BookBAL = new CLS_Book() { ConnectionString = this.ConnectionString };
+            _BookBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book() { ConnectionString = this.ConnectionString };
             _CompaniaBAL = new CLS_CompaniaBAL();
             _CompaniaInfo = _CompaniaBAL.GetCompaniaInfo();
         }
@@ -1109,7 +1109,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             List<string> Cols = new List<string>();
             List<string> ColsReady = new List<string>();
 
-            CLS_Book _BookBAL = new CLS_Book();
+            LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book _BookBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
             var _Book = _BookBAL.GetBook(BookName);
             CLS_Template eTemplate = new CLS_Template(_Book.TemplateId);
             // A constructor never returns null, so this return is never taken.

@@ -27,7 +27,7 @@ using System.Text;
 using System.Web.Configuration;
 using ERROR = LORVAVEX.EVRERA.BusinessLayer.CLS_Excel;
 using Eb = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using Eb1 = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks;
+using Eb1 = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using General = LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 using PC = LORVAVEX.EVRERA.GLOBAL;
 using Procnasa = LORVAVEX.EVRERA.DataAccess;

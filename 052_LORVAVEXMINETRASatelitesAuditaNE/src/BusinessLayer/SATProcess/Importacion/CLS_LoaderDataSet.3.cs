@@ -18,11 +18,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// at all. Returns an empty list when elements exist but none is a payroll node. Callers
         /// must handle both cases.
         /// </summary>
-        private List<NominaEntity> CreateNomina12Object_List(string FileName, Comprobante Comprobante)
+        private List<CFDLib.Entities.Complementos.Nomina12.NominaEntity> CreateNomina12Object_List(string FileName, Comprobante Comprobante)
         {
             try
             {
-                List<NominaEntity> nominaListResponse = new List<NominaEntity>();
+                List<CFDLib.Entities.Complementos.Nomina12.NominaEntity> nominaListResponse = new List<CFDLib.Entities.Complementos.Nomina12.NominaEntity>();
 
                 //Si no existe el complemento nomina, no tiene caso que continue. 
                 if (Comprobante.Complemento.Any == null)
@@ -43,7 +43,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     // result.
                     if (node.Name == "nomina12:Nomina")
                     {
-                        NominaEntity nominaEntity = new NominaEntity();
+                        CFDLib.Entities.Complementos.Nomina12.NominaEntity nominaEntity = new CFDLib.Entities.Complementos.Nomina12.NominaEntity();
                         foreach (XmlAttribute xmlAttribute in node.Attributes)
                         {
                             // Attribute names are lower-cased before matching, so "TipoNomina" and
