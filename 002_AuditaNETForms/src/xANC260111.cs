@@ -4,11 +4,9 @@ using System.Text;
 using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlClient;
-using LORVAVEX.EVRERA.CommonWinForms;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.Core.Global;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
@@ -26,7 +24,7 @@ using LORVAVEX.EVRERA.Controls;
 using System.Diagnostics;
 using LORVAVEX.EVRERA.BackgroundTask;
 using System.ComponentModel;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System.Xml;
 using ConnectorSATCore;
 using LORVAVEX.EVRERA;
@@ -44,7 +42,6 @@ namespace AuditaNET.Forms
         #region StarterVariables
 
         public int SesionId { get; set; }
-        public enum SatelliteType{AuditaNET, Guardata}
 
         public bool m_IsCancelledVisible { get; set; }
         public SatelliteType CurrentSatellite { get; set; }

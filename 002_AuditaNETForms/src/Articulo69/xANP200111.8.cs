@@ -5,7 +5,7 @@ using System.IO;
 using System.Data;
 
 using LORVAVEX.EVRERA;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Grid;
@@ -13,12 +13,10 @@ using DevExpress.XtraGrid.Views.Base;
 using DevExpress.XtraPrinting.Export;
 
 using DevExpress.XtraPrinting;
-using LORVAVEX.MINETRA.CoreFoundation.CFDV33;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.SATValidator.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
@@ -58,7 +56,7 @@ namespace AuditaNET.Forms.Articulo69
                     RFCs = "''";
                 }
 
-                if(CurrentArticle == ArticleType.Article69)
+                if(CurrentArticle == ArticleType.Articulo69)
                 {
                     clsVerificacion.Articulo = "69";
                 }
@@ -174,7 +172,7 @@ namespace AuditaNET.Forms.Articulo69
             CLS_HistorialVerificacionArticulo69BAL historialVerificacion = new CLS_HistorialVerificacionArticulo69BAL();
 
             string Article = string.Empty;
-            if (CurrentArticle == ArticleType.Article69)
+            if (CurrentArticle == ArticleType.Articulo69)
             {
                 Article = "69";
             }
@@ -227,7 +225,7 @@ namespace AuditaNET.Forms.Articulo69
                     _dsVALIDATIONS = new System.Data.DataSet("ARTICULO69");
                     // The result table layout depends on the article. The invoice table layout is
                     // the same for both articles.
-                    _dtBOLETINADOS = CurrentArticle == ArticleType.Article69 ? clsArticulo69.CreateDefaultResultTableStructureArticulo69() :
+                    _dtBOLETINADOS = CurrentArticle == ArticleType.Articulo69 ? clsArticulo69.CreateDefaultResultTableStructureArticulo69() :
                         clsArticulo69B.CreateDefaultResultTableStructureArticulo69B();
                     _dtFACTURAS = clsArticulo69B.CreateDefaulFacturas();
 
@@ -382,7 +380,7 @@ namespace AuditaNET.Forms.Articulo69
                 dtTipoArticulo.Columns.Add("Articulo");
 
                 System.Data.DataRow drTipoArticulo = dtTipoArticulo.NewRow();
-                if (CurrentArticle == ArticleType.Article69)
+                if (CurrentArticle == ArticleType.Articulo69)
                 {
                     drTipoArticulo["Articulo"] = "69";
                 }
@@ -407,7 +405,7 @@ namespace AuditaNET.Forms.Articulo69
                 {
                     // The two branches copy different column sets. Columns not copied stay empty
                     // and are later filled with ".".
-                    if (CurrentArticle == ArticleType.Article69)
+                    if (CurrentArticle == ArticleType.Articulo69)
                     {
                         foreach (System.Data.DataRow row in drValidados)
                         {
@@ -762,7 +760,7 @@ namespace AuditaNET.Forms.Articulo69
                     LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo clunsederInfo = ClsConf.GetConfig();
 
                     string MessageMail = string.Format("{0}{1}{2}", Message, Environment.NewLine, TextError);
-                    string Mensaje = CurrentArticle == ArticleType.Article69 ? "Reporte de Estados de RFCs bajo el Articulo 69" :
+                    string Mensaje = CurrentArticle == ArticleType.Articulo69 ? "Reporte de Estados de RFCs bajo el Articulo 69" :
                         "Reporte de Estados de RFCs bajo el Articulo 69B";
 
                      System.Collections.Generic.List<string> lstMail = new System.Collections.Generic.List<string>();
