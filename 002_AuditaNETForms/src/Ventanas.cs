@@ -343,10 +343,6 @@ namespace AuditaNET.Forms.ERP
     {
     }
 
-    public class xERP110010 : eBookGeneralRibbonForm
-    {
-    }
-
     /// <summary>Payment complements (ANDD): C for clients, P for suppliers.</summary>
     public class xERP130010 : eBookGeneralRibbonForm
     {

@@ -92,7 +92,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
             this.Observaciones = new DevExpress.XtraGrid.Columns.GridColumn();
             this.MetodoPagogridColumn = new DevExpress.XtraGrid.Columns.GridColumn();
             this.repositoryItemCheckEdit1 = new DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit();
-            this.splash = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WaitForm1), true, true);
+            this.splash = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::LORVAVEX.MINETRA.WinForms.WaitForm1), true, true);
             this.folderBrowserDialog1 = new System.Windows.Forms.FolderBrowserDialog();
             ((System.ComponentModel.ISupportInitialize)(this.RibbonControl)).BeginInit();
             ((System.ComponentModel.ISupportInitialize)(this.ClientPanel)).BeginInit();

@@ -323,7 +323,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
         DataSet GetExcelDataXLSX(string FileName){
             try{
                 DataSet DS = null;
-                using (XLWorkbook workBook = new XLWorkbook(FileName, XLEventTracking.Disabled)){
+                using (XLWorkbook workBook = new XLWorkbook(FileName)){
                     int wSheetCount = workBook.Worksheets.Count();
                     DS = new DataSet(Path.GetFileName(FileName));
                     for (int i = 1; i <= wSheetCount; i++){
@@ -1216,7 +1216,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
                 CallBack = new CLS_BackgroundCallBack();
                 CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(CallBack_GralCallBack);
                 
-                LoadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.Progressbar, DevExpress.Utils.HorzAlignment.Default);
+                LoadingSplash = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.ProgressBar, DevExpress.Utils.HorzAlignment.Default);
                 CompanyBAL = new CLS_CompaniaBAL();
                 // The company RFC read here is what single-company rows are compared against and
                 // what names the unissued-receipts file.

@@ -106,7 +106,7 @@ Namespace eBOOK
                 Return result
             End If
 
-            Using dialog As New Forms.ReportQuestionsForm(Questions, Answers)
+            Using dialog As New Forms.xEBR230013(Questions, Answers)
                 If dialog.ShowDialog(Owner) = DialogResult.OK Then
                     result = dialog.Answers
                 Else

@@ -431,7 +431,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
 
                     switch ((CLS_OptionTypeInfo.eMinetraElement)eMinetraElement)
                     {
-                        case CLS_OptionTypeInfo.eMinetraElement.REPORTE:
+                        case CLS_OptionTypeInfo.eMinetraElement.Reporte:
                             new CLS_Report { 
                                 connectionString = GLOBAL.CONFIG.SystemConnectionString 
                             }.PerformReport(elementID, questionResponses, 0);

@@ -201,6 +201,7 @@ Public Class CTRL_LoadingSplash
         eChargingOneTask = LoadingImage
         GetView = LoadingImage
         TypeCube = LoadingImage
+        Specific = LoadingImage
     End Enum
 #End Region
 

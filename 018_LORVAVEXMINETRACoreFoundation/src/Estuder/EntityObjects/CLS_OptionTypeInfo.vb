@@ -39,6 +39,8 @@ Public Class CLS_OptionTypeInfo
         Dash
         ''' <summary>A report of the books, as Guardata names it.</summary>
         ReporteLibreria = Reporte
+        ''' <summary>A dashboard, as AuditaNET's option runner names it.</summary>
+        DASHBOARD = Dash
     End Enum
 
 

@@ -1,22 +1,21 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
-Namespace eBOOK.Forms
+Namespace eBook.Forms
 
     ''' <summary>
-    ''' Asks the questions of a report or dashboard. Each answer starts with the one given, or the
-    ''' question's default; the mandatory ones must be answered.
+    ''' The questions window of the eBook reports (xEBR230013): asks the questions of a report or dashboard. Each
+    ''' answer starts with the one given, or the question's default; the mandatory ones must be answered.
     ''' </summary>
-    Public Class ReportQuestionsForm
+    Public Class xEBR230013
         Inherits DevExpress.XtraEditors.XtraForm
 
         Friend WithEvents QuestionsGrid As DataGridView
         Friend WithEvents AcceptButtonControl As DevExpress.XtraEditors.SimpleButton
         Friend WithEvents CancelButtonControl As DevExpress.XtraEditors.SimpleButton
 
-        Private ReadOnly m_Questions As List(Of CLS_ReportQuestionInfo)
+        Private m_Questions As New List(Of CLS_ReportQuestionInfo)
 
-        Public Sub New(ByVal Questions As List(Of CLS_ReportQuestionInfo), ByVal Answers As ArrayList)
-            m_Questions = Questions
+        Public Sub New()
             QuestionsGrid = New DataGridView()
             AcceptButtonControl = New DevExpress.XtraEditors.SimpleButton()
             CancelButtonControl = New DevExpress.XtraEditors.SimpleButton()
@@ -43,13 +42,34 @@ Namespace eBOOK.Forms
             ClientSize = New Size(484, 260)
             Controls.AddRange(New Control() {QuestionsGrid, AcceptButtonControl, CancelButtonControl})
             FormBorderStyle = FormBorderStyle.FixedDialog
-            Name = "ReportQuestionsForm"
+            Name = "xEBR230013"
             StartPosition = FormStartPosition.CenterParent
             Text = "Parámetros"
             ResumeLayout(False)
+        End Sub
 
-            For index As Integer = 0 To Questions.Count - 1
-                Dim question As CLS_ReportQuestionInfo = Questions(index)
+        Public Sub New(ByVal Questions As List(Of CLS_ReportQuestionInfo), ByVal Answers As ArrayList)
+            Me.New()
+            ShowQuestions(Questions, Answers)
+        End Sub
+
+        ''' <summary>
+        ''' The questions asked, each starting with its default.
+        ''' </summary>
+        Public Property ReportQuestions As List(Of CLS_ReportQuestionInfo)
+            Get
+                Return m_Questions
+            End Get
+            Set(ByVal value As List(Of CLS_ReportQuestionInfo))
+                ShowQuestions(value, Nothing)
+            End Set
+        End Property
+
+        Private Sub ShowQuestions(ByVal Questions As List(Of CLS_ReportQuestionInfo), ByVal Answers As ArrayList)
+            m_Questions = If(Questions, New List(Of CLS_ReportQuestionInfo))
+            QuestionsGrid.Rows.Clear()
+            For index As Integer = 0 To m_Questions.Count - 1
+                Dim question As CLS_ReportQuestionInfo = m_Questions(index)
                 Dim answer As Object = If(Answers IsNot Nothing AndAlso index < Answers.Count, Answers(index), question.DefaultValue)
                 QuestionsGrid.Rows.Add(If(String.IsNullOrEmpty(question.FilterPrompt), question.FilterName, question.FilterPrompt), answer)
                 QuestionsGrid.Rows(index).Cells(1).ReadOnly = question.SoloLectura
@@ -59,6 +79,10 @@ Namespace eBOOK.Forms
         ''' <summary>
         ''' The answers, keyed by the question's variable.
         ''' </summary>
+        Public Function GetAnswers() As Hashtable
+            Return Answers
+        End Function
+
         Public ReadOnly Property Answers As Hashtable
             Get
                 Dim result As New Hashtable
