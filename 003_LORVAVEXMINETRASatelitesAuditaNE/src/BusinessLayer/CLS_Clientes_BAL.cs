@@ -16,6 +16,11 @@ using System.Windows.Forms;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_Book = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book;
+    using CLS_Template = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template;
+    using CLS_TemplateFilters_Detail = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_TemplateFilters_Detail;
+
     public class CLS_Clientes_BAL
     {
         public CLS_SubsetInfo createDefaultSubset()

@@ -21,6 +21,9 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_HELP = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_HELP;
+
     public class CLS_CuadresGlobales_BAL
     {
         //------------------------------------------------------

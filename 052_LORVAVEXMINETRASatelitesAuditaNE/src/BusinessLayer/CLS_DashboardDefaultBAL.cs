@@ -1,5 +1,8 @@
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_HELP = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_HELP;
+
     using Colectas.CFDConsultaSAT.Entities;
     using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
     using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;

@@ -30,6 +30,11 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.DefaultOptions;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_Book = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book;
+    using CLS_FileAttach = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach;
+    using CLS_HELP = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_HELP;
+
     /// <summary>
     /// Registers the tool's stored procedures, reports, filter prompts, print layouts, analysis
     /// cube and index scripts in the database. Every GetOrCreate method is written to be re-run: it

@@ -48,6 +48,9 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CatalogosCFDI;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_Book = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book;
+
     public class ChkAuditaNET : CLS_AssemblyStructure
     {
         public const string m_AssemblyName = "AuditaNET";

@@ -25,6 +25,9 @@ using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_MenuPermitions = LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MenuPermitions;
+
     public class CLS_Fixes_DAL
     {
         public string connectionString { get; set; }

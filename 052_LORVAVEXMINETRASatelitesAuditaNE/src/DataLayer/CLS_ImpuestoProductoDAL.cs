@@ -25,6 +25,9 @@ using System.Xml;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_Book = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book;
+
     public class CLS_ImpuestoProductoDAL: Guardata.Core.DataLayer.CLS_ImpuestoProducto_DAL
     {
         #region Private Properties

@@ -19,17 +19,9 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 {
-    public class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
+    public partial class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
     {
-        #region Variables Generales
-        string HeaderTableName;
-        #endregion
-     
         #region Métodos Públicos
-        public override string BookName
-        {
-            get { return "gMaestraSAT"; }
-        }
         public override CLS_gMaestraInfo.FieldNames FieldName
         {
             get { return new CLS_gMaestraSATFieldNames(); }

@@ -15,7 +15,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
     /// <summary>
     /// Clase de acceso a datos de la clase CLS_gMaestraSAT_DAL. Campos adicionales relacionados con el SAT
     /// </summary>
-    public class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
+    public partial class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
     {
         #region BookName
 

@@ -11,16 +11,11 @@ using System.Text;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 {
-    public class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
-    {
-        public override string BookName
-        {
-            get
-            {
-                return "gMaestraSAT";
-            }
-        }
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
 
+    public partial class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
+    {
         private static string EscapeText(string value)
         {
             return value == null ? "" : value.Replace("'", "''");

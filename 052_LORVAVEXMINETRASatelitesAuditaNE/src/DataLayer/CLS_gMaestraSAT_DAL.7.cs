@@ -14,16 +14,11 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 {
-    public class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
-    {
-        /// <summary>
-        /// Nombre del libro de Maestra
-        /// </summary>
-        public override string BookName
-        {
-            get { return "gMaestraSAT"; }
-        }
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
 
+    public partial class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
+    {
         /// <summary>
         /// Guardado Cancelados
         /// </summary>

@@ -24,6 +24,9 @@ using LORVAVEX.EVRERA.BackgroundTask;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using Functions = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions;
+
     public class CLS_SatCfdiDiario_DAL
     {
         /// <summary>

@@ -30,6 +30,12 @@ using Oracle.ManagedDataAccess.Client;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_Template = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template;
+
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
+
     /// <summary>
     /// Imports downloaded invoice XML files into the audit database. Each batch is bulk-copied
     /// inside one SQL transaction, and extra catalogues are loaded afterwards. A lock file keeps

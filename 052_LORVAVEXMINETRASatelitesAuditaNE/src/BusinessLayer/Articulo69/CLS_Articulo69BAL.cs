@@ -35,6 +35,9 @@ using LORVAVEX.EVRERA;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_ClientInfo = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo;
+
 	public class CLS_Articulo69BAL
 	{
         #region Variables

@@ -24,6 +24,9 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
 {
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
+
     /// <summary>
     /// Business layer for the Article 69B checks. It wraps CLS_Articulo69BDAL, builds the
     /// consolidated multi-company Excel report and its email, and defines the book, field and

@@ -30,6 +30,9 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
+
     partial class CLS_ImportarCFDISAT
     {
         private void ImportXMLSAT_Bulk(CLS_SATProcess.CFDIType CFDIType)

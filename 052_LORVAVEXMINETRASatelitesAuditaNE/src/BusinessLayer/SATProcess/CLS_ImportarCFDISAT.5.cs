@@ -33,6 +33,9 @@ using t_Ubicacion = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
+
     internal partial class CLS_ImportarCFDISAT
     {
         /// <summary>

@@ -19,6 +19,9 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
 {
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
+
     /// <summary>
     /// Clase de la capa de datos para la tabla SATProcess
     /// </summary>

@@ -10,6 +10,15 @@ using System.Xml;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using DeduccionEntity = CFDLib.Entities.Complementos.Nomina12.DeduccionEntity;
+    using DeduccionesEntity = CFDLib.Entities.Complementos.Nomina12.DeduccionesEntity;
+    using EmisorEntity = CFDLib.Entities.Complementos.Nomina12.EmisorEntity;
+    using IncapacidadEntity = CFDLib.Entities.Complementos.Nomina12.IncapacidadEntity;
+    using PercepcionEntity = CFDLib.Entities.Complementos.Nomina12.PercepcionEntity;
+    using PercepcionesEntity = CFDLib.Entities.Complementos.Nomina12.PercepcionesEntity;
+    using ReceptorEntity = CFDLib.Entities.Complementos.Nomina12.ReceptorEntity;
+
     public partial class CLS_LoaderDataSet
     {
         /// <summary>

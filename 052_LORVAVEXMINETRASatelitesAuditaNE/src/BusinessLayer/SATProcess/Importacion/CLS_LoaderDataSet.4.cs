@@ -7,16 +7,8 @@ using System.Xml;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
-    public class CLS_LoaderDataSet
+    public partial class CLS_LoaderDataSet
     {
-        private DataSet data;
-        /// <summary>
-        /// Obtiene o establece un valor que indica el contenido del
-        /// archivo XML ya sea CFDI versión 3.3 o CBB que este
-        /// procesando la clase
-        /// </summary>
-        public String XmlContent { set; get; }        
-
         /// <summary>
         /// Builds the payroll entity from the flattened DataSet tables and the raw complement XML.
         /// It returns null when Ds is null or has no Nomina row.

@@ -41,21 +41,8 @@ using ComercialExteriorEntity = CFDlibSerializer.Entities.Cfd32.ComercialExterio
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
-    public class CLS_LoaderDataSet
+    public partial class CLS_LoaderDataSet
     {
-        #region [Propiedades - Variables]
-        private DataSet data;
-        private List<CLS_AgrupacionesInfo> _Agrupaciones = null;
-        private CLS_AgrupacionesSAT_BAL _AgrupacionesSAT_BAL = null;
-        private List<CLS_CompConInfo> _CompConInfos = null;
-        private string UUIDActive = string.Empty;
-        #endregion
-
-        #region Propiedades
-
-        public CLS_LoaderSettings LoaderSettings { get; set; }
-
-        #endregion
         #region [metodos]
         /// <summary>
         /// Appends one gBitacora log row and one ResumeImport row for a file. An empty

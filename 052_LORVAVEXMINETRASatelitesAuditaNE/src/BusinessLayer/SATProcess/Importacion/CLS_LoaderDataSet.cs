@@ -40,7 +40,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         private CLS_AgrupacionesSAT_BAL _AgrupacionesSAT_BAL;
         CLS_ComConBAL _ComConBAL;
         List<CLS_CompConInfo> _CompConInfos;
-        string UUIDActive;
+        string UUIDActive = string.Empty;
         CLS_LoaderQuerys LoaderQuerys;
         int DataSetCounter;
 

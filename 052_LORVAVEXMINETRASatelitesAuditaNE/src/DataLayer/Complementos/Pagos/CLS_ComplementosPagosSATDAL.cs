@@ -33,6 +33,9 @@ using DefaultBooks = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Default
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
 {
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
+
     /// <summary>
     /// Data layer for the SAT payment complement books. It maps the header, payment,
     /// related-document, tax, withholding and transfer books to their field-name sets and table
