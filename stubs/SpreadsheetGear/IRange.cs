@@ -8,6 +8,12 @@ namespace SpreadsheetGear
         /// <summary>The range given in A1 notation ("B2" or "A1:C3"), relative to this range.</summary>
         IRange this[string address] { get; }
         IRange Columns { get; }
+        /// <summary>The whole columns of the range.</summary>
+        IRange EntireColumn { get; }
+        /// <summary>The Excel number format of the range's cells, written when saved.</summary>
+        string NumberFormat { get; set; }
+        IFont Font { get; }
+        IInterior Interior { get; }
         object Value { get; set; }
         /// <summary>Writes the column names in the first row and the rows below, from the range's top-left cell.</summary>
         void CopyFromDataTable(DataTable dataTable, Data.SetDataFlags flags);

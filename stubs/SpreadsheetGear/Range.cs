@@ -29,6 +29,43 @@ namespace SpreadsheetGear
 
         public IRange Columns => this;
 
+        public IRange EntireColumn => new Range(sheet, 1, left, 1048576, right);
+
+        private string numberFormat;
+        public string NumberFormat
+        {
+            get => numberFormat;
+            set { numberFormat = value; Style(s => s.NumberFormat.Format = value); }
+        }
+
+        public IFont Font => new RangeFont(this);
+
+        public IInterior Interior => new RangeInterior(this);
+
+        private void Style(Action<ClosedXML.Excel.IXLStyle> apply) => sheet.Styles.Add((top, left, bottom, right, apply));
+
+        private sealed class RangeFont : IFont
+        {
+            private readonly Range range;
+            private bool bold;
+            private double size;
+            internal RangeFont(Range range) { this.range = range; }
+            public bool Bold { get => bold; set { bold = value; range.Style(s => s.Font.Bold = value); } }
+            public double Size { get => size; set { size = value; range.Style(s => s.Font.FontSize = value); } }
+        }
+
+        private sealed class RangeInterior : IInterior
+        {
+            private readonly Range range;
+            private System.Drawing.Color color;
+            internal RangeInterior(Range range) { this.range = range; }
+            public System.Drawing.Color Color
+            {
+                get => color;
+                set { color = value; range.Style(s => s.Fill.BackgroundColor = ClosedXML.Excel.XLColor.FromColor(value)); }
+            }
+        }
+
         public object Value
         {
             get => sheet.Get(top, left);

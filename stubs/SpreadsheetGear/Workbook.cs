@@ -38,6 +38,10 @@ namespace SpreadsheetGear
                     var target = book.Worksheets.Add(sheet.Name);
                     foreach (var cell in sheet.Values)
                         target.Cell(cell.Key.Row, cell.Key.Column).Value = XLCellValue.FromObject(cell.Value);
+                    foreach (var style in sheet.Styles)
+                        style.Apply(style.Top == 1 && style.Bottom == 1048576
+                            ? target.Columns(style.Left, style.Right).Style
+                            : target.Range(style.Top, style.Left, style.Bottom, style.Right).Style);
                     foreach (var column in sheet.AutoFitColumns)
                         target.Column(column).AdjustToContents();
                 }

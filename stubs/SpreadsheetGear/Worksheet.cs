@@ -1,6 +1,8 @@
 // Stand-in for the SpreadsheetGear worksheet, written from this project's callers: cell values by row and column (from 1).
+using System;
 using System.Collections.Generic;
 using System.Linq;
+using ClosedXML.Excel;
 
 namespace SpreadsheetGear
 {
@@ -8,6 +10,8 @@ namespace SpreadsheetGear
     {
         internal readonly Dictionary<(int Row, int Column), object> Values = new Dictionary<(int Row, int Column), object>();
         internal readonly HashSet<int> AutoFitColumns = new HashSet<int>();
+        /// <summary>The formats given to ranges (top, left, bottom, right), in order, applied when saved.</summary>
+        internal readonly List<(int Top, int Left, int Bottom, int Right, Action<IXLStyle> Apply)> Styles = new List<(int, int, int, int, Action<IXLStyle>)>();
 
         public string Name { get; set; }
 

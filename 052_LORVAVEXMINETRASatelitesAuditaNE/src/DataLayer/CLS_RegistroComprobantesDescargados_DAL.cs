@@ -227,17 +227,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 if (info != null)
                 {
                     List<CLS_FieldValues> flds = new List<CLS_FieldValues>();
-                    flds.Add(new CLS_FieldValues("ANIO", info.Año.ToString(), ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("DOWNLOADED", info.Descargado ? "1" : "0", ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("DIA", info.Dia.ToString(), ModEnums.FieldType.NUMBER));
+                    flds.Add(new CLS_FieldValues("ANIO", info.Año.ToString(), ModEnums.FieldType.Number));
+                    flds.Add(new CLS_FieldValues("DOWNLOADED", info.Descargado ? "1" : "0", ModEnums.FieldType.Number));
+                    flds.Add(new CLS_FieldValues("DIA", info.Dia.ToString(), ModEnums.FieldType.Number));
                     // DateTime.MinValue is stored as an empty value, which matches how
                     // GetEntityObject reads an empty LASTDATE back. Non-empty dates use the
                     // current culture's ToString format.
                     flds.Add(new CLS_FieldValues("LASTDATE", 
                         (info.FechaUltimoComprobante > DateTime.MinValue) ? info.FechaUltimoComprobante.ToString() : "", ModEnums.FieldType.Date));
-                    flds.Add(new CLS_FieldValues("MES", info.Mes.ToString(), ModEnums.FieldType.NUMBER));
+                    flds.Add(new CLS_FieldValues("MES", info.Mes.ToString(), ModEnums.FieldType.Number));
                     flds.Add(new CLS_FieldValues("SERIEFOLIO", info.SerieFolio, ModEnums.FieldType.Text));
-                    flds.Add(new CLS_FieldValues("TOTAL", info.TotalComprobantes.ToString(), ModEnums.FieldType.NUMBER));
+                    flds.Add(new CLS_FieldValues("TOTAL", info.TotalComprobantes.ToString(), ModEnums.FieldType.Number));
                     flds.Add(new CLS_FieldValues("TipoComprobante", info.TipoComprobante, ModEnums.FieldType.Text));
 
                     CLS_MAESTRA dbMaestra = new CLS_MAESTRA{ ConnectionString = this.ConnectionString };
@@ -264,14 +264,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 if (info != null)
                 {
                     List<CLS_FieldValues> flds = new List<CLS_FieldValues>();
-                    flds.Add(new CLS_FieldValues("ANIO", info.Año.ToString(), ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("DOWNLOADED", info.Descargado ? "1" : "0", ModEnums.FieldType.NUMBER));
-                    flds.Add(new CLS_FieldValues("DIA", info.Dia.ToString(), ModEnums.FieldType.NUMBER));
+                    flds.Add(new CLS_FieldValues("ANIO", info.Año.ToString(), ModEnums.FieldType.Number));
+                    flds.Add(new CLS_FieldValues("DOWNLOADED", info.Descargado ? "1" : "0", ModEnums.FieldType.Number));
+                    flds.Add(new CLS_FieldValues("DIA", info.Dia.ToString(), ModEnums.FieldType.Number));
                     flds.Add(new CLS_FieldValues("LASTDATE", 
                         (info.FechaUltimoComprobante > DateTime.MinValue) ? info.FechaUltimoComprobante.ToString() : "", ModEnums.FieldType.Date));
-                    flds.Add(new CLS_FieldValues("MES", info.Mes.ToString(), ModEnums.FieldType.NUMBER));
+                    flds.Add(new CLS_FieldValues("MES", info.Mes.ToString(), ModEnums.FieldType.Number));
                     flds.Add(new CLS_FieldValues("SERIEFOLIO", info.SerieFolio, ModEnums.FieldType.Text));
-                    flds.Add(new CLS_FieldValues("TOTAL", info.TotalComprobantes.ToString(), ModEnums.FieldType.NUMBER));
+                    flds.Add(new CLS_FieldValues("TOTAL", info.TotalComprobantes.ToString(), ModEnums.FieldType.Number));
                     flds.Add(new CLS_FieldValues("TipoComprobante", info.TipoComprobante, ModEnums.FieldType.Text));
 
                     CLS_MAESTRA dbMaestra = new CLS_MAESTRA { ConnectionString = this.ConnectionString };

@@ -202,7 +202,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 if (gMaestraInfo != null)
                 {
                     List<CLS_FieldValues> fieldValues = new List<CLS_FieldValues>();
-                    fieldValues.Add(new CLS_FieldValues(FieldName.Observaciones1, gMaestraInfo.Observaciones1, FieldType.VARCHAR));
+                    fieldValues.Add(new CLS_FieldValues(FieldName.Observaciones1, gMaestraInfo.Observaciones1, FieldType.varchar));
                     CLS_MAESTRA _MAESTRA = new CLS_MAESTRA { ConnectionString = Conn };
                     HeaderTableName = _MAESTRA.GetHeaderTableName(BookName);
 

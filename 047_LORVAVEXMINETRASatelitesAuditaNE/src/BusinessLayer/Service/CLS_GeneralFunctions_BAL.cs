@@ -12,6 +12,9 @@ using LORVAVEX.EVRERA.IODevicesClasses;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 {
+    // Process here is the system's: the library's namespace BusinessLayer.Process would hide it from the usings above
+    using Process = System.Diagnostics.Process;
+
     /// <summary>
     /// Installs, removes, starts, stops and checks the Windows service, and writes to the event
     /// log. Service tasks run sc.exe and throw with a user-facing message when a precondition or

@@ -97,12 +97,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 if (CFDIDiarioInfo != null)
                 {
                     _ValoresEncabezado = new List<CLS_FieldValues>();
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Fecha, CFDIDiarioInfo.Fecha.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_DATETIME));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante, ((int)CFDIDiarioInfo.TipoComprobante).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Cantidad, ((int)CFDIDiarioInfo.Cantidad).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.MasQuinientos, ((int)(CFDIDiarioInfo.MasQuinientos ? 1 : 0)).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Estatus, ((int)CFDIDiarioInfo.Estatus).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.IdSolicitud, ((int)CFDIDiarioInfo.IdSolicitud).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Fecha, CFDIDiarioInfo.Fecha.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_DATETIME));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante, ((int)CFDIDiarioInfo.TipoComprobante).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Cantidad, ((int)CFDIDiarioInfo.Cantidad).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.MasQuinientos, ((int)(CFDIDiarioInfo.MasQuinientos ? 1 : 0)).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Estatus, ((int)CFDIDiarioInfo.Estatus).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.IdSolicitud, ((int)CFDIDiarioInfo.IdSolicitud).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
                     return Functions.InsertinBook(BookName, _ValoresEncabezado, null, ConnectionString);
                 }
                 else
@@ -127,10 +127,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 if (CFDIDiarioInfo != null)
                 {
                     _ValoresEncabezado = new List<CLS_FieldValues>();
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Fecha, CFDIDiarioInfo.Fecha.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_DATETIME));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante, ((int)CFDIDiarioInfo.TipoComprobante).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Cantidad, ((int)CFDIDiarioInfo.Cantidad).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.MasQuinientos, ((int)(CFDIDiarioInfo.MasQuinientos ? 1 : 0)).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Fecha, CFDIDiarioInfo.Fecha.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_DATETIME));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante, ((int)CFDIDiarioInfo.TipoComprobante).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Cantidad, ((int)CFDIDiarioInfo.Cantidad).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.MasQuinientos, ((int)(CFDIDiarioInfo.MasQuinientos ? 1 : 0)).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
 
                     return Functions.UpdateinBook(BookName, _ValoresEncabezado, null, CFDIDiarioInfo.Id, ConnectionString);
                 }
@@ -155,8 +155,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 if (CFDIDiarioInfo != null)
                 {
                     _ValoresEncabezado = new List<CLS_FieldValues>();
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Estatus, ((int)CFDIDiarioInfo.Estatus).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.IdSolicitud, ((int)CFDIDiarioInfo.IdSolicitud).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Estatus, ((int)CFDIDiarioInfo.Estatus).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.IdSolicitud, ((int)CFDIDiarioInfo.IdSolicitud).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
 
                     return Functions.UpdateinBook(BookName, _ValoresEncabezado, null, CFDIDiarioInfo.Id, ConnectionString);
                 }
@@ -182,10 +182,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 if (CFDIDiarioInfo != null)
                 {
                     _ValoresEncabezado = new List<CLS_FieldValues>();
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Fecha, CFDIDiarioInfo.Fecha.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_DATETIME));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante, ((int)CFDIDiarioInfo.TipoComprobante).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.Estatus, ((int)CFDIDiarioInfo.Estatus).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
-                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.Columnas.IdSolicitud, ((int)CFDIDiarioInfo.IdSolicitud).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Fecha, CFDIDiarioInfo.Fecha.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_DATETIME));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante, ((int)CFDIDiarioInfo.TipoComprobante).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.Estatus, ((int)CFDIDiarioInfo.Estatus).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
+                    _ValoresEncabezado.Add(new CLS_FieldValues(CLS_SatCfdiDiarioInfo.FieldNames.IdSolicitud, ((int)CFDIDiarioInfo.IdSolicitud).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.FTYP_INTEGER));
                     return Functions.InsertinBook(BookName, _ValoresEncabezado, null, ConnectionString);
                 }
                 else
@@ -213,9 +213,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         string.Format("SELECT {0} FROM {1} WHERE {2}='{3}' AND {4}={5} AND {0}>0",
                         CLS_NumDocControl.Columnas.NumDoc,
                         HeaderTableName,
-                        CLS_SatCfdiDiarioInfo.Columnas.Fecha,
+                        CLS_SatCfdiDiarioInfo.FieldNames.Fecha,
                         DiarioInfo.Fecha.ToString("yyyy-MM-dd"),
-                        CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante,
+                        CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante,
                         (int)DiarioInfo.TipoComprobante),
                         ConnectionString);
 
@@ -280,10 +280,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     DataTable dtSQL = SqlHelper.ExecuteDatatable(
                         string.Format("SELECT * FROM {0} WHERE {1}>='{2}' AND {1}<='{3}' AND NUM_DOC>0 AND {4} is not null",
                         HeaderTableName, 
-                        CLS_SatCfdiDiarioInfo.Columnas.Fecha, 
+                        CLS_SatCfdiDiarioInfo.FieldNames.Fecha, 
                         InitialDate.ToString("yyyy-MM-dd"), 
                         FinalDate.ToString("yyyy-MM-dd"),
-                        CLS_SatCfdiDiarioInfo.Columnas.Cantidad),
+                        CLS_SatCfdiDiarioInfo.FieldNames.Cantidad),
                         ConnectionString);
 
                     if (dtSQL != null && dtSQL.Rows.Count > 0)
@@ -317,10 +317,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     DataTable dtSQL = SqlHelper.ExecuteDatatable(
                         string.Format("SELECT * FROM {0} WHERE {1}>='{2}' AND {1}<='{3}' AND NUM_DOC>0 AND {4} is not null",
                         HeaderTableName,
-                        CLS_SatCfdiDiarioInfo.Columnas.Fecha,
+                        CLS_SatCfdiDiarioInfo.FieldNames.Fecha,
                         InitialDate.ToString("yyyy-MM-dd"),
                         FinalDate.ToString("yyyy-MM-dd"),
-                        CLS_SatCfdiDiarioInfo.Columnas.Cantidad),
+                        CLS_SatCfdiDiarioInfo.FieldNames.Cantidad),
                         builderconnection);
 
                     if (dtSQL != null && dtSQL.Rows.Count > 0)
@@ -356,11 +356,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     DataTable dtSQL = SqlHelper.ExecuteDatatable(
                         string.Format("SELECT * FROM {0} WHERE {1}>='{2}' AND {1}<='{3}' AND {4}>0 AND {5}={6} AND NUM_DOC>0",
                         HeaderTableName,
-                        CLS_SatCfdiDiarioInfo.Columnas.Fecha,
+                        CLS_SatCfdiDiarioInfo.FieldNames.Fecha,
                         InitialDate.ToString("yyyy-MM-dd"),
                         FinalDate.ToString("yyyy-MM-dd"),
-                        CLS_SatCfdiDiarioInfo.Columnas.Estatus,
-                        CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante,
+                        CLS_SatCfdiDiarioInfo.FieldNames.Estatus,
+                        CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante,
                         Tipo),
                         ConnectionString);
                     if (dtSQL != null && dtSQL.Rows.Count > 0)
@@ -392,12 +392,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     DataTable dtSQL = SqlHelper.ExecuteDatatable(
                         string.Format("SELECT * FROM {0} WHERE {1}>='{2}' AND {1}<='{3}' AND {4}={5} AND NUM_DOC>0 AND {6} is not null",
                         HeaderTableName,
-                        CLS_SatCfdiDiarioInfo.Columnas.Fecha,
+                        CLS_SatCfdiDiarioInfo.FieldNames.Fecha,
                         InitialDate.ToString("yyyy-MM-dd"),
                         FinalDate.ToString("yyyy-MM-dd"),
-                        CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante,
+                        CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante,
                         Tipo,
-                        CLS_SatCfdiDiarioInfo.Columnas.Cantidad),
+                        CLS_SatCfdiDiarioInfo.FieldNames.Cantidad),
                         ConnectionString);
                     if (dtSQL != null && dtSQL.Rows.Count > 0)
                     {
@@ -434,31 +434,31 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     {
                         oEntity.Id = int.Parse(Row[CLS_NumDocControl.Columnas.NumDoc].ToString());
                     }
-                    if (Row[CLS_SatCfdiDiarioInfo.Columnas.Fecha] != null)
+                    if (Row[CLS_SatCfdiDiarioInfo.FieldNames.Fecha] != null)
                     {
-                        oEntity.Fecha = DateTime.Parse(Row[CLS_SatCfdiDiarioInfo.Columnas.Fecha].ToString());
+                        oEntity.Fecha = DateTime.Parse(Row[CLS_SatCfdiDiarioInfo.FieldNames.Fecha].ToString());
                     }
-                    if (Row[CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante] != null)
+                    if (Row[CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante] != null)
                     {
-                        oEntity.TipoComprobante = (CLS_SatCfdiDiarioInfo.Tipo)Enum.Parse(typeof(CLS_SatCfdiDiarioInfo.Tipo), Row[CLS_SatCfdiDiarioInfo.Columnas.TipoComprobante].ToString());
+                        oEntity.TipoComprobante = (CLS_SatCfdiDiarioInfo.Tipo)Enum.Parse(typeof(CLS_SatCfdiDiarioInfo.Tipo), Row[CLS_SatCfdiDiarioInfo.FieldNames.TipoComprobante].ToString());
                     }
-                    if (!string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.Columnas.Cantidad].ToString()))
+                    if (!string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.FieldNames.Cantidad].ToString()))
                     {
-                        oEntity.Cantidad = int.Parse(Row[CLS_SatCfdiDiarioInfo.Columnas.Cantidad].ToString());
+                        oEntity.Cantidad = int.Parse(Row[CLS_SatCfdiDiarioInfo.FieldNames.Cantidad].ToString());
                     }
-                    if (!string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.Columnas.MasQuinientos].ToString()))
+                    if (!string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.FieldNames.MasQuinientos].ToString()))
                     {
                         // Convert.ToBoolean on a string accepts only "True" or "False", so the
                         // stored value must read back in that form.
-                        oEntity.MasQuinientos = Convert.ToBoolean(Row[CLS_SatCfdiDiarioInfo.Columnas.MasQuinientos].ToString());
+                        oEntity.MasQuinientos = Convert.ToBoolean(Row[CLS_SatCfdiDiarioInfo.FieldNames.MasQuinientos].ToString());
                     }
-                    if (Row[CLS_SatCfdiDiarioInfo.Columnas.Estatus] != null && !string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.Columnas.Estatus].ToString()))
+                    if (Row[CLS_SatCfdiDiarioInfo.FieldNames.Estatus] != null && !string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.FieldNames.Estatus].ToString()))
                     {
-                        oEntity.Estatus = (CLS_SatCfdiDiarioInfo.TEstatus)Enum.Parse(typeof(CLS_SatCfdiDiarioInfo.TEstatus), Row[CLS_SatCfdiDiarioInfo.Columnas.Estatus].ToString());
+                        oEntity.Estatus = (CLS_SatCfdiDiarioInfo.TEstatus)Enum.Parse(typeof(CLS_SatCfdiDiarioInfo.TEstatus), Row[CLS_SatCfdiDiarioInfo.FieldNames.Estatus].ToString());
                     }
-                    if (Row[CLS_SatCfdiDiarioInfo.Columnas.IdSolicitud] != null && !string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.Columnas.IdSolicitud].ToString()))
+                    if (Row[CLS_SatCfdiDiarioInfo.FieldNames.IdSolicitud] != null && !string.IsNullOrEmpty(Row[CLS_SatCfdiDiarioInfo.FieldNames.IdSolicitud].ToString()))
                     {
-                        oEntity.IdSolicitud = int.Parse(Row[CLS_SatCfdiDiarioInfo.Columnas.IdSolicitud].ToString());
+                        oEntity.IdSolicitud = int.Parse(Row[CLS_SatCfdiDiarioInfo.FieldNames.IdSolicitud].ToString());
                     }
                     if (Row["FHA_CAMBIO"] != null && !string.IsNullOrEmpty(Row["FHA_CAMBIO"].ToString().Trim()))
                     {

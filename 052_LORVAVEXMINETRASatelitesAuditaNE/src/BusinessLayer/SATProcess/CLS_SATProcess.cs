@@ -19,6 +19,9 @@ using System.Diagnostics;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
+    // Process here is the system's: the library's namespace BusinessLayer.Process would hide it from the usings above
+    using Process = System.Diagnostics.Process;
+
     // the browser control: inside the Core namespace the name alone means the Core.WebBrowser namespace
     using WebBrowser = System.Windows.Forms.WebBrowser;
     public class CLS_SATProcess

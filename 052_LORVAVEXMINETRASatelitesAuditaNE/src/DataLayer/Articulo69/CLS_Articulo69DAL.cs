@@ -432,18 +432,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (Articulo69Info != null)
                 {
                     List<CLS_FieldValues> fieldTable = new List<CLS_FieldValues>();
-                    fieldTable.Add(new CLS_FieldValues("RFC", Articulo69Info.RFC, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("RazonSocial", Articulo69Info.RazonSocial.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String)); fieldTable.Add(new CLS_FieldValues("IsArticulo69", ((Convert.ToBoolean(Articulo69Info.IsArticulo69)) ? 1 : 0).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean));
-                    fieldTable.Add(new CLS_FieldValues("Tipo", Articulo69Info.Tipo, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", Articulo69Info.EstatusInvestigacion, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Message", Articulo69Info.Message, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Persona", Articulo69Info.Persona, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("RFC", Articulo69Info.RFC, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("RazonSocial", Articulo69Info.RazonSocial.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING)); fieldTable.Add(new CLS_FieldValues("IsArticulo69", ((Convert.ToBoolean(Articulo69Info.IsArticulo69)) ? 1 : 0).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean));
+                    fieldTable.Add(new CLS_FieldValues("Tipo", Articulo69Info.Tipo, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", Articulo69Info.EstatusInvestigacion, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Message", Articulo69Info.Message, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Persona", Articulo69Info.Persona, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("FechaInicial", Articulo69Info.FechaInicial.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaPublicacion", Articulo69Info.FechaPublicacion.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaListaSAT", Articulo69Info.FechaListaSAT.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaActualizacionLista", Articulo69Info.FechaActualizacionLista.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaValidacionRFC", Articulo69Info.FechaValidacionRFC.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("Origen", Articulo69Info.Origen, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("Origen", Articulo69Info.Origen, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
 
                     CLS_MAESTRA mtoArticulo69 = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = mtoArticulo69.GetHeaderTableName(BookName);
@@ -468,19 +468,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (nRow != null)
                 {
                     List<CLS_FieldValues> fieldTable = new List<CLS_FieldValues>();
-                    fieldTable.Add(new CLS_FieldValues("RFC", nRow["RFC"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("RazonSocial", nRow["RazonSocial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("RFC", nRow["RFC"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("RazonSocial", nRow["RazonSocial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("IsArticulo69", ((Convert.ToBoolean(nRow["IsArticulo69"])) ? 1 : 0).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean));
-                    fieldTable.Add(new CLS_FieldValues("Tipo", nRow["Tipo"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("Tipo", nRow["Tipo"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("FechaInicial", nRow["FechaInicial"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaPublicacion", nRow["FechaPublicacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaListaSAT", nRow["FechaListaSAT"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaActualizacionLista", nRow["FechaActualizacionLista"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaValidacionRFC", nRow["FechaValidacionRFC"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
 
                     CLS_MAESTRA mtoArticulo69 = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = mtoArticulo69.GetHeaderTableName(BookName);
@@ -509,16 +509,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 {
                     List<CLS_FieldValues> fieldTable = new List<CLS_FieldValues>();
 
-                    fieldTable.Add(new CLS_FieldValues("RFC", Articulo69Info.RFC, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("RazonSocial", Articulo69Info.RazonSocial.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("RFC", Articulo69Info.RFC, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("RazonSocial", Articulo69Info.RazonSocial.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("IsArticulo69", ((Convert.ToBoolean(Articulo69Info.IsArticulo69)) ? 1 : 0).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean));
-                    fieldTable.Add(new CLS_FieldValues("Tipo", Articulo69Info.Tipo, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", Articulo69Info.EstatusInvestigacion, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Message", Articulo69Info.Message, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Persona", Articulo69Info.Persona, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("Tipo", Articulo69Info.Tipo, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", Articulo69Info.EstatusInvestigacion, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Message", Articulo69Info.Message, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Persona", Articulo69Info.Persona, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("FechaInicial", Articulo69Info.FechaInicial.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaPublicacion", Articulo69Info.FechaPublicacion.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("Origen", Articulo69Info.Origen, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("Origen", Articulo69Info.Origen, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
 
                     CLS_MAESTRA mtoArticulo69 = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = mtoArticulo69.GetHeaderTableName(BookName);
@@ -544,19 +544,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 {
                     List<CLS_FieldValues> fieldTable = new List<CLS_FieldValues>();
 
-                    fieldTable.Add(new CLS_FieldValues("RFC", nRow["RFC"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("RazonSocial", nRow["RazonSocial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("RFC", nRow["RFC"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("RazonSocial", nRow["RazonSocial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("IsArticulo69", ((Convert.ToBoolean(nRow["IsArticulo69"])) ? 1 : 0).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean));
-                    fieldTable.Add(new CLS_FieldValues("Tipo", nRow["Tipo"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
-                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("Tipo", nRow["Tipo"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("FechaInicial", nRow["FechaInicial"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaPublicacion", nRow["FechaPublicacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaListaSAT", nRow["FechaListaSAT"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaActualizacionLista", nRow["FechaActualizacionLista"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaValidacionRFC", nRow["FechaValidacionRFC"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String));
+                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
 
                     CLS_MAESTRA mtoArticulo69 = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = mtoArticulo69.GetHeaderTableName(BookName);

@@ -140,11 +140,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (Articulo69Info != null)
                 {
                     List<CoreFoundation.Common.DataLayer.CLS_FieldValues> _columnList = new List<CoreFoundation.Common.DataLayer.CLS_FieldValues>();
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", Articulo69Info.Estatus, FieldType.Varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", Articulo69Info.Estatus, FieldType.varchar));
                     // Descripcion must not be null. Calling ToString on it throws, and the
                     // exception surfaces through the catch as a plain Exception. Estatus is passed
                     // as is.
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", Articulo69Info.Descripcion.ToString(), FieldType.Varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", Articulo69Info.Descripcion.ToString(), FieldType.varchar));
 
                     var CatGenarl = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = CatGenarl.GetHeaderTableName(BookName);
@@ -172,8 +172,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (nRow != null)
                 {
                     List<CoreFoundation.Common.DataLayer.CLS_FieldValues> _columnList = new List<CoreFoundation.Common.DataLayer.CLS_FieldValues>();
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", nRow["Estatus"].ToString(), FieldType.Varchar));
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", nRow["Descripcion"].ToString(), FieldType.Varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", nRow["Estatus"].ToString(), FieldType.varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", nRow["Descripcion"].ToString(), FieldType.varchar));
 
                     var CatGenarl = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = CatGenarl.GetHeaderTableName(BookName);
@@ -201,8 +201,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (Articulo69Info != null)
                 {
                     List<CoreFoundation.Common.DataLayer.CLS_FieldValues> _columnList = new List<CoreFoundation.Common.DataLayer.CLS_FieldValues>();
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", Articulo69Info.Estatus, FieldType.Varchar));
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", Articulo69Info.Descripcion.ToString(), FieldType.Varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", Articulo69Info.Estatus, FieldType.varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", Articulo69Info.Descripcion.ToString(), FieldType.varchar));
 
                     var CatGenarl = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = CatGenarl.GetHeaderTableName(BookName);
@@ -231,8 +231,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (nRow != null)
                 {
                     List<CoreFoundation.Common.DataLayer.CLS_FieldValues> _columnList = new List<CoreFoundation.Common.DataLayer.CLS_FieldValues>();
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", nRow["Estatus"].ToString(), FieldType.Varchar));
-                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", nRow["Descripcion"].ToString(), FieldType.Varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", nRow["Estatus"].ToString(), FieldType.varchar));
+                    _columnList.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("Descripcion", nRow["Descripcion"].ToString(), FieldType.varchar));
 
                     var CatGenarl = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = CatGenarl.GetHeaderTableName(BookName);

@@ -147,12 +147,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                 {
                     Fields = new List<CLS_FieldValues>();
 
-                    Fields.Add(new CLS_FieldValues("FileName", EntityObject.FileName, ModEnums.FieldType.Char));
-                    Fields.Add(new CLS_FieldValues("FechaImportacion", EntityObject.FechaImportacion.ToString(), ModEnums.FieldType.dateTime));
-                    Fields.Add(new CLS_FieldValues("UsuarioPaper", EntityObject.UsuarioPaper, ModEnums.FieldType.Char));
+                    Fields.Add(new CLS_FieldValues("FileName", EntityObject.FileName, ModEnums.FieldType.CHAR));
+                    Fields.Add(new CLS_FieldValues("FechaImportacion", EntityObject.FechaImportacion.ToString(), ModEnums.FieldType.DateTime));
+                    Fields.Add(new CLS_FieldValues("UsuarioPaper", EntityObject.UsuarioPaper, ModEnums.FieldType.CHAR));
                     // Booleans are stored as 1 or 0 in an int column.
                     Fields.Add(new CLS_FieldValues("Procesado", (EntityObject.Procesado ? 1 : 0).ToString(), ModEnums.FieldType.Int));
-                    Fields.Add(new CLS_FieldValues("ErrorImportacion", EntityObject.ErrorImportacion, ModEnums.FieldType.Char));
+                    Fields.Add(new CLS_FieldValues("ErrorImportacion", EntityObject.ErrorImportacion, ModEnums.FieldType.CHAR));
 
                     //Detalles
                     FieldsDets = new List<List<CLS_FieldValues>>();
@@ -162,12 +162,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                         {
                             var FieldsDet = new List<CLS_FieldValues>();
                             FieldsDet.Add(new CLS_FieldValues("Linea", Entidad.Linea.ToString(), ModEnums.FieldType.Int));
-                            FieldsDet.Add(new CLS_FieldValues("Origen", Entidad.Origen, ModEnums.FieldType.Char));
-                            FieldsDet.Add(new CLS_FieldValues("CfdiUUID", Entidad.CfdiUUID, ModEnums.FieldType.Char));
+                            FieldsDet.Add(new CLS_FieldValues("Origen", Entidad.Origen, ModEnums.FieldType.CHAR));
+                            FieldsDet.Add(new CLS_FieldValues("CfdiUUID", Entidad.CfdiUUID, ModEnums.FieldType.CHAR));
                             FieldsDet.Add(new CLS_FieldValues("Importado", (Entidad.Importado ? 1 : 0).ToString(), ModEnums.FieldType.Int));
-                            FieldsDet.Add(new CLS_FieldValues("ErrorPaper", Entidad.ErrorPaper, ModEnums.FieldType.Char));
-                            FieldsDet.Add(new CLS_FieldValues("PaymentNumRegistroSAP", Entidad.PaymentNumRegistroSAP, ModEnums.FieldType.Char));
-                            FieldsDet.Add(new CLS_FieldValues("CFDINumRegistroSAP", Entidad.CFDINumRegistroSAP, ModEnums.FieldType.Char));
+                            FieldsDet.Add(new CLS_FieldValues("ErrorPaper", Entidad.ErrorPaper, ModEnums.FieldType.CHAR));
+                            FieldsDet.Add(new CLS_FieldValues("PaymentNumRegistroSAP", Entidad.PaymentNumRegistroSAP, ModEnums.FieldType.CHAR));
+                            FieldsDet.Add(new CLS_FieldValues("CFDINumRegistroSAP", Entidad.CFDINumRegistroSAP, ModEnums.FieldType.CHAR));
                             FieldsDets.Add(FieldsDet);
 
                         }
@@ -206,11 +206,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                 {
                     Fields = new List<CLS_FieldValues>();
 
-                    Fields.Add(new CLS_FieldValues("FileName", EntityObject.FileName, ModEnums.FieldType.Char));
-                    Fields.Add(new CLS_FieldValues("FechaImportacion", EntityObject.FechaImportacion.ToString(), ModEnums.FieldType.dateTime));
-                    Fields.Add(new CLS_FieldValues("UsuarioPaper", EntityObject.UsuarioPaper, ModEnums.FieldType.Char));
+                    Fields.Add(new CLS_FieldValues("FileName", EntityObject.FileName, ModEnums.FieldType.CHAR));
+                    Fields.Add(new CLS_FieldValues("FechaImportacion", EntityObject.FechaImportacion.ToString(), ModEnums.FieldType.DateTime));
+                    Fields.Add(new CLS_FieldValues("UsuarioPaper", EntityObject.UsuarioPaper, ModEnums.FieldType.CHAR));
                     Fields.Add(new CLS_FieldValues("Procesado", (EntityObject.Procesado ? 1 : 0).ToString(), ModEnums.FieldType.Int));
-                    Fields.Add(new CLS_FieldValues("ErrorImportacion", EntityObject.ErrorImportacion, ModEnums.FieldType.Char));
+                    Fields.Add(new CLS_FieldValues("ErrorImportacion", EntityObject.ErrorImportacion, ModEnums.FieldType.CHAR));
 
                     //Detalles
                     FieldsDets = new List<List<CLS_FieldValues>>();
@@ -220,13 +220,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                         {
                             var FieldsDet = new List<CLS_FieldValues>();
                             FieldsDet.Add(new CLS_FieldValues("Linea", Entidad.Linea.ToString(), ModEnums.FieldType.Int));
-                            FieldsDet.Add(new CLS_FieldValues("Origen", Entidad.Origen, ModEnums.FieldType.Char));
-                            FieldsDet.Add(new CLS_FieldValues("Origen", Entidad.Origen, ModEnums.FieldType.Char));
-                            FieldsDet.Add(new CLS_FieldValues("CfdiUUID", Entidad.CfdiUUID, ModEnums.FieldType.Char));
+                            FieldsDet.Add(new CLS_FieldValues("Origen", Entidad.Origen, ModEnums.FieldType.CHAR));
+                            FieldsDet.Add(new CLS_FieldValues("Origen", Entidad.Origen, ModEnums.FieldType.CHAR));
+                            FieldsDet.Add(new CLS_FieldValues("CfdiUUID", Entidad.CfdiUUID, ModEnums.FieldType.CHAR));
                             FieldsDet.Add(new CLS_FieldValues("Importado", (Entidad.Importado ? 1 : 0).ToString(), ModEnums.FieldType.Int));
-                            FieldsDet.Add(new CLS_FieldValues("ErrorPaper", Entidad.ErrorPaper, ModEnums.FieldType.Char));
-                            FieldsDet.Add(new CLS_FieldValues("PaymentNumRegistroSAP", Entidad.PaymentNumRegistroSAP, ModEnums.FieldType.Char));
-                            FieldsDet.Add(new CLS_FieldValues("CFDINumRegistroSAP", Entidad.CFDINumRegistroSAP, ModEnums.FieldType.Char));
+                            FieldsDet.Add(new CLS_FieldValues("ErrorPaper", Entidad.ErrorPaper, ModEnums.FieldType.CHAR));
+                            FieldsDet.Add(new CLS_FieldValues("PaymentNumRegistroSAP", Entidad.PaymentNumRegistroSAP, ModEnums.FieldType.CHAR));
+                            FieldsDet.Add(new CLS_FieldValues("CFDINumRegistroSAP", Entidad.CFDINumRegistroSAP, ModEnums.FieldType.CHAR));
                             FieldsDets.Add(FieldsDet);
 
                         }

@@ -29,10 +29,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         }
 
         /// <summary>
+        /// For the signed-in project (AuditaNET's own calls).
+        /// </summary>
+        public CLS_RequestService() : this(CONFIG?.EstuderConnectionString)
+        {
+        }
+
+        /// <summary>
         /// Envelope of a call about an entity (Solicitud, Descarga, RespaldoPaquete...) of a
         /// project, signed with the installation's licence.
         /// </summary>
-        public XDocument CreateXML_Call(string Entity, Dictionary<string, string> Parameters, int ProjectId)
+        public XDocument CreateXML_Call(string Entity, Dictionary<string, string> Parameters, int ProjectId = 0)
         {
             return new XDocument(new XElement("Call",
                 new XElement("Header",
@@ -95,7 +102,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         /// Whether the service keeps packages for the company's RFC; false when the service does
         /// not answer.
         /// </summary>
-        public static bool CanBackupOnServer(string RFC, string LogIdentifier)
+        public static bool CanBackupOnServer(string RFC, string LogIdentifier = "Service_Log")
         {
             try
             {
