@@ -88,5 +88,491 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ((byte[])(obj));
             }
         }
+
+        internal static string EventRegisterName {
+            get {
+                return ResourceManager.GetString("EventRegisterName", resourceCulture);
+            }
+        }
+
+        internal static string EventSource {
+            get {
+                return ResourceManager.GetString("EventSource", resourceCulture);
+            }
+        }
+
+        internal static string MonitorConfigFileName {
+            get {
+                return ResourceManager.GetString("MonitorConfigFileName", resourceCulture);
+            }
+        }
+
+        internal static string ProgramDescription {
+            get {
+                return ResourceManager.GetString("ProgramDescription", resourceCulture);
+            }
+        }
+
+        internal static string ProgramName {
+            get {
+                return ResourceManager.GetString("ProgramName", resourceCulture);
+            }
+        }
+
+        internal static System.Drawing.Bitmap Auditar {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("Auditar", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap Busqueda_Avanzada_SAT {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("Busqueda_Avanzada_SAT", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap Chart {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("Chart", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap Configuration_Wizard {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("Configuration_Wizard", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap Descarga_e_importacion {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("Descarga_e_importacion", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap EmptyTableRowSeparator_32x32 {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("EmptyTableRowSeparator_32x32", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap ImportacionDescarga {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("ImportacionDescarga", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap Reports_icon {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("Reports_icon", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap XML_Data_2 {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("XML_Data_2", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap analisis_de_metadatos {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("analisis_de_metadatos", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap analisis_metados_descargados {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("analisis_metados_descargados", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap auditanetBackground {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("auditanetBackground", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap auditar_nomina {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("auditar_nomina", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap catalogode_clasificacion_sat {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("catalogode_clasificacion_sat", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap cfdi_emitido {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("cfdi_emitido", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap cfdi_general {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("cfdi_general", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap cfdi_incidencias {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("cfdi_incidencias", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap cfdi_recibido {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("cfdi_recibido", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap client_80_20 {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("client_80_20", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap clientes {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("clientes", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap complementos_pago_emitidos {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("complementos_pago_emitidos", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap complementos_pago_recibidos {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("complementos_pago_recibidos", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap comprobantes_cancelados {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("comprobantes_cancelados", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap comprobantes_de_pago {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("comprobantes_de_pago", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap comprobantes_importados_sat {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("comprobantes_importados_sat", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap comprobantes_rango {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("comprobantes_rango", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap configuracion_fiel {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("configuracion_fiel", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap configuracion_general {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("configuracion_general", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap datos_dela_empresa {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("datos_dela_empresa", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap descarga_de_solicitudes {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("descarga_de_solicitudes", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap descarga_por_navegador {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("descarga_por_navegador", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap envio_de_solicitud {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("envio_de_solicitud", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap excel_sheet {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("excel_sheet", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap fechas_analizadas {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("fechas_analizadas", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap historial_de_solicitudes {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("historial_de_solicitudes", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap import_box {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("import_box", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap importacion_2000 {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("importacion_2000", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap importacion_solicitudes {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("importacion_solicitudes", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap ingr_egre {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("ingr_egre", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap monitor_multiempresa {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("monitor_multiempresa", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap monitor_solicitudes {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("monitor_solicitudes", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap nominas_importadas_sat {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("nominas_importadas_sat", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap paq_down {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("paq_down", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap pdf_v {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("pdf_v", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap per_ded_sumarizados {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("per_ded_sumarizados", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap percepciones_y_deducciones {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("percepciones_y_deducciones", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap procesos_iniciales {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("procesos_iniciales", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap product_service {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("product_service", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap productos {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("productos", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap productos_por_proveedor {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("productos_por_proveedor", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap proveedores {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("proveedores", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap recibo_de_nomina_duplicados {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("recibo_de_nomina_duplicados", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap recibos_nomina_detallados {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("recibos_nomina_detallados", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap report_comp_80 {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("report_comp_80", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap report_ven_80 {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("report_ven_80", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap report_vent {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("report_vent", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap reporte_anual_clienteproveedor {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("reporte_anual_clienteproveedor", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap reporte_anual_productos_sat {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("reporte_anual_productos_sat", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap reporte_compras_anual {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("reporte_compras_anual", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap reporte_devolucion_iva_sar {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("reporte_devolucion_iva_sar", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap reporte_empresa_vs_sat_anual {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("reporte_empresa_vs_sat_anual", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap reporte_proveedores8020 {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("reporte_proveedores8020", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap resumen_anual_sat {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("resumen_anual_sat", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap resumen_de_descargas {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("resumen_de_descargas", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap resumenanual_de_pagos {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("resumenanual_de_pagos", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap sheets {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("sheets", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap simple_excel {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("simple_excel", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap simple_pdf {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("simple_pdf", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap simple_report {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("simple_report", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap simple_xml {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("simple_xml", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap sync {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("sync", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap trabajadores {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("trabajadores", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap verificacion_cancelados_sat {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("verificacion_cancelados_sat", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap verificacion_tablas {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("verificacion_tablas", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap xml {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("xml", resourceCulture)));
+            }
+        }
+
+        internal static System.Drawing.Bitmap auditanetICON {
+            get {
+                return ((System.Drawing.Bitmap)(ResourceManager.GetObject("auditanetICON", resourceCulture)));
+            }
+        }
     }
 }
