@@ -6,6 +6,9 @@ namespace SpreadsheetGear
         /// <summary>A new workbook with one empty sheet, "Hoja1".</summary>
         public static IWorkbook GetWorkbook() => new Workbook();
 
+        /// <summary>The culture reads and writes numbers and dates in the real library; the stand-in keeps values as given.</summary>
+        public static IWorkbook GetWorkbook(System.Globalization.CultureInfo culture) => new Workbook();
+
         /// <summary>Opens an .xlsx file (read through ClosedXML).</summary>
         public static IWorkbook GetWorkbook(string fileName) => Workbook.Open(fileName);
     }

@@ -435,7 +435,7 @@ Public Class SqlHelper
     ''' <param name="Transaction">The transaction to use for this query.</param>
     ''' <returns>The number of affected rows.</returns>
     ''' <remarks>Uses standard timeout.</remarks>
-    Public Shared Function ExecuteNonQuery(ByVal Query As String, ByVal Connection As SqlConnection, ByVal Transaction As SqlTransaction, Optional ByVal TimeOut As Integer = 0) As Integer
+    Public Shared Function ExecuteNonQuery(ByVal Query As String, ByVal Connection As SqlConnection, Optional ByVal Transaction As SqlTransaction = Nothing, Optional ByVal TimeOut As Integer = 0) As Integer
         ' TimeOut 0 leaves the command at its default of 30 seconds. It does not mean "no limit"
         ' here. The string overload below sets CommandTimeout = 0 directly on its own connection,
         ' and there 0 means wait indefinitely. The same call can therefore behave differently

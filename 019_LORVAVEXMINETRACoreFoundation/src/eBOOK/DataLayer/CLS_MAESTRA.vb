@@ -37,6 +37,12 @@ Namespace eBOOK.DataLayer
             Return If(String.IsNullOrEmpty(Book.DetailTableName), String.Format("TD_{0}", Book.Id), Book.DetailTableName)
         End Function
 
+        ''' <summary>The detail table of the book with this number.</summary>
+        Public Function GetDetailTableName(ByVal BookId As Integer) As String
+            Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(BookId)
+            Return If(Book Is Nothing, String.Format("TD_{0}", BookId), GetDetailTableName(Book.Name))
+        End Function
+
         ''' <summary>The book whose header table this is (0 when none).</summary>
         Public Function GetBookIdbyTableName(ByVal TableName As String) As Integer
             Dim Id As Integer = Convert.ToInt32(GetValue(ConnectionString, String.Format("SELECT [Id] FROM [{0}] WHERE [HeaderTableName] = @p0", CLS_Conf_Bloq.TableName), TableName))
