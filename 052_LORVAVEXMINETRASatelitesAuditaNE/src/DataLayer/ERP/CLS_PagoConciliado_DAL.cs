@@ -22,6 +22,9 @@ using LORVAVEX.EVRERA.BackgroundTask;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
 {
+    // the payment entity's column names (its Field enumeration) under the name the filters use
+    using PagoConciliadoInfo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ERP.CLS_PagoConciliado_Info;
+
     /// <summary>
     /// Data access for the "PagosConciliados" book: runs the reconciliation stored procedure,
     /// classifies each returned row against the tax authority data, picks notification templates
