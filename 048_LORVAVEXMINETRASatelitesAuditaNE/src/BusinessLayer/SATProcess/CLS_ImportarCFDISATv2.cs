@@ -30,6 +30,12 @@ using Oracle.ManagedDataAccess.Client;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using CLS_Template = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template;
+
+    // Funciones here is EVRERA's class: the library's namespace Core.Funciones would hide it from the usings above
+    using Funciones = LORVAVEX.EVRERA.Funciones;
+
     /// <summary>
     /// Imports downloaded invoice XML files into the audit database. Each batch is bulk-copied
     /// inside one SQL transaction, and extra catalogues are loaded afterwards. A lock file keeps
@@ -82,7 +88,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         private CLS_FieldsImport_BAL _ConfigFields_BAL;
         private List<CLS_FieldsImport_Info> _ConfigFields;
 
-        private CLS_Book _BookBAL;
+        private LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book _BookBAL;
 
         private string ConnectionString;
 
@@ -156,7 +162,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             _ConfGeneralInfo = ConfGeneralBAL.GetGeneralConfigInfo();
             _ConfigFields_BAL = new CLS_FieldsImport_BAL() { ConnectionString = this.ConnectionString };
             _ConfigFields = _ConfigFields_BAL.GetFieldsByProduct("AuditaNet");
-            _BookBAL = new CLS_Book() { ConnectionString = this.ConnectionString };
+            _BookBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book() { ConnectionString = this.ConnectionString };
             _CompaniaBAL = new CLS_CompaniaBAL();
             _CompaniaInfo = _CompaniaBAL.GetCompaniaInfo();
         }
@@ -1109,7 +1115,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             List<string> Cols = new List<string>();
             List<string> ColsReady = new List<string>();
 
-            CLS_Book _BookBAL = new CLS_Book();
+            LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book _BookBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
             var _Book = _BookBAL.GetBook(BookName);
             CLS_Template eTemplate = new CLS_Template(_Book.TemplateId);
             // A constructor never returns null, so this return is never taken.

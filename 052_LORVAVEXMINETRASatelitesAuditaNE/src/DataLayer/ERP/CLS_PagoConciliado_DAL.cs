@@ -22,6 +22,9 @@ using LORVAVEX.EVRERA.BackgroundTask;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
 {
+    // the payment entity's column names (its Field enumeration) under the name the filters use
+    using PagoConciliadoInfo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ERP.CLS_PagoConciliado_Info;
+
     /// <summary>
     /// Data access for the "PagosConciliados" book: runs the reconciliation stored procedure,
     /// classifies each returned row against the tax authority data, picks notification templates
@@ -117,7 +120,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                           ,new CLS_FieldValues("Clave",PagoConciliadoInfo.Clave,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("RFC",PagoConciliadoInfo.RFC,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("RazonSocial",PagoConciliadoInfo.RazonSocial,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
-                          ,new CLS_FieldValues("FechaPago",PagoConciliadoInfo.FechaPago.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.date)
+                          ,new CLS_FieldValues("FechaPago",PagoConciliadoInfo.FechaPago.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date)
                           ,new CLS_FieldValues("FormaPago",PagoConciliadoInfo.FormaPago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("Moneda",PagoConciliadoInfo.Moneda,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("TipoComprobante",PagoConciliadoInfo.TipoComprobante, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
@@ -151,7 +154,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                         {
                             List<CLS_FieldValues> det = new List<CLS_FieldValues>()
                             {
-                                  new CLS_FieldValues("IdPagoERP",factura.IdPagoERP.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.number)
+                                  new CLS_FieldValues("IdPagoERP",factura.IdPagoERP.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number)
                                   ,new CLS_FieldValues("SerieFactura",factura.SerieFactura, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("FolioFactura",factura.FolioFactura, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("UUIDFactura",factura.UUIDFactura, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
@@ -161,8 +164,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                                   ,new CLS_FieldValues("Parcialidad",factura.Parcialidad,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("Departamento",factura.Departamento,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("ReferenciaERP",factura.ReferenciaERP,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
-                                  ,new CLS_FieldValues("FechaRegistro",factura.FechaRegistro.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.date)
-                                  ,new CLS_FieldValues("FechaFacturacion",factura.FechaFacturacion.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.date)
+                                  ,new CLS_FieldValues("FechaRegistro",factura.FechaRegistro.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date)
+                                  ,new CLS_FieldValues("FechaFacturacion",factura.FechaFacturacion.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date)
                                   ,new CLS_FieldValues("ImporteFactura",factura.ImporteFactura.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.nvarchar)
                                   ,new CLS_FieldValues("ImportePagado",factura.ImportePagado.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.nvarchar)
                                   ,new CLS_FieldValues("SaldoFactura",factura.SaldoFactura.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.nvarchar)
@@ -216,7 +219,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                           ,new CLS_FieldValues("Clave",PagoConciliadoInfo.Clave,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("RFC",PagoConciliadoInfo.RFC,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("RazonSocial",PagoConciliadoInfo.RazonSocial,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
-                          ,new CLS_FieldValues("FechaPago",PagoConciliadoInfo.FechaPago.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.date)
+                          ,new CLS_FieldValues("FechaPago",PagoConciliadoInfo.FechaPago.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date)
                           ,new CLS_FieldValues("FormaPago",PagoConciliadoInfo.FormaPago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("Moneda",PagoConciliadoInfo.Moneda,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                           ,new CLS_FieldValues("TipoComprobante",PagoConciliadoInfo.TipoComprobante, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
@@ -250,7 +253,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                         {
                             List<CLS_FieldValues> det = new List<CLS_FieldValues>()
                             {
-                                  new CLS_FieldValues("IdPagoERP",factura.IdPagoERP.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.number)
+                                  new CLS_FieldValues("IdPagoERP",factura.IdPagoERP.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number)
                                   ,new CLS_FieldValues("SerieFactura",factura.SerieFactura, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("FolioFactura",factura.FolioFactura, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("UUIDFactura",factura.UUIDFactura, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
@@ -260,8 +263,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                                   ,new CLS_FieldValues("Parcialidad",factura.Parcialidad,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("Departamento",factura.Departamento,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
                                   ,new CLS_FieldValues("ReferenciaERP",factura.ReferenciaERP,CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.varchar)
-                                  ,new CLS_FieldValues("FechaRegistro",factura.FechaRegistro.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.date)
-                                  ,new CLS_FieldValues("FechaFacturacion",factura.FechaFacturacion.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.date)
+                                  ,new CLS_FieldValues("FechaRegistro",factura.FechaRegistro.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date)
+                                  ,new CLS_FieldValues("FechaFacturacion",factura.FechaFacturacion.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date)
                                   ,new CLS_FieldValues("ImporteFactura",factura.ImporteFactura.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.nvarchar)
                                   ,new CLS_FieldValues("ImportePagado",factura.ImportePagado.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.nvarchar)
                                   ,new CLS_FieldValues("SaldoFactura",factura.SaldoFactura.ToString(),CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.nvarchar)
