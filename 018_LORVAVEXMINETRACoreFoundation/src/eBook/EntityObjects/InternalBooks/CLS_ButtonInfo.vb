@@ -83,6 +83,11 @@ Namespace eBook.EntityObjects.InternalBooks
             ReportGenerator = Reporte
         End Enum
 
+
+        ''' <summary>The option types of the menu (rows of EXEC02: 1 is EXE, a program).</summary>
+        Public Enum eOptionType
+            Executable = 1
+        End Enum
 #Region "Campos - Constantes"
 
         ''' <summary>
