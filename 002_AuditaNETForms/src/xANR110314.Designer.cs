@@ -128,7 +128,7 @@ namespace AuditaNET.Forms
             this.ExcelbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
             this.Largeimage = new DevExpress.Utils.ImageCollection(this.components);
             this.ComparebarButtonItem = new DevExpress.XtraBars.BarButtonItem();
-            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::AuditaNET.Forms.WaitForm1), true, true);
+            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::LORVAVEX.MINETRA.WinForms.WaitForm1), true, true);
             this.MonthComboBoxEdit = new DevExpress.XtraEditors.ComboBoxEdit();
             this.LabelControl2 = new DevExpress.XtraEditors.LabelControl();
             this.LabelControl1 = new DevExpress.XtraEditors.LabelControl();

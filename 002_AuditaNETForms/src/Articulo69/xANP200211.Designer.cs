@@ -165,7 +165,7 @@ namespace AuditaNET.Forms.Articulo69
             this.repositoryItemCheckEdit_Adjuntos_ind = new DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit();
             this.repositoryItemCheckedComboBoxEdit1 = new DevExpress.XtraEditors.Repository.RepositoryItemCheckedComboBoxEdit();
             this.gridView1 = new DevExpress.XtraGrid.Views.Grid.GridView();
-            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::AuditaNET.Forms.WaitForm1), true, true);
+            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::LORVAVEX.MINETRA.WinForms.WaitForm1), true, true);
             this.PrincipalRibbonPage = new DevExpress.XtraBars.Ribbon.RibbonPage();
             this.OperacionRibbonPageGroup = new DevExpress.XtraBars.Ribbon.RibbonPageGroup();
             this.VerificarbarButtonItem = new DevExpress.XtraBars.BarButtonItem();

@@ -73,7 +73,7 @@ namespace AuditaNET.Forms.Paper
             this.ReportesBarButtonItem = new DevExpress.XtraBars.BarButtonItem();
             this.CargarB2BBarButtonItem = new DevExpress.XtraBars.BarButtonItem();
             this.LargeImageCollection = new DevExpress.Utils.ImageCollection(this.components);
-            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::AuditaNET.Forms.Paper.WaitForm1), true, true);
+            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::LORVAVEX.MINETRA.WinForms.WaitForm1), true, true);
             this.panelControl1 = new DevExpress.XtraEditors.PanelControl();
             this.ErroresTextEdit = new DevExpress.XtraEditors.TextEdit();
             this.ProcesadosTextEdit = new DevExpress.XtraEditors.TextEdit();

@@ -201,6 +201,35 @@ Public Class CTRL_LoadingSplash
         eChargingOneTask = LoadingImage
         GetView = LoadingImage
         TypeCube = LoadingImage
+        ''' <summary>The loading styles AuditaNET's windows name: its progress bars and marquee, else the loading image.</summary>
+        Progress = ProgressBar
+        ltProgressBar = ProgressBar
+        SplashProgress = ProgressBar
+        Progressive = ProgressBar
+        OfflineProgressBar = ProgressBar
+        NormalBar = ProgressBar
+        Marquee = MarqueeProgressBar
+        WaitForm = LoadingImage
+        oLoadingLines = LoadingImage
+        withOutCancel = LoadingImage
+        WaitAnimation = LoadingImage
+        Start = LoadingImage
+        Standard = LoadingImage
+        SplashCenter = LoadingImage
+        Simple = LoadingImage
+        OnlyFormControls = LoadingImage
+        Nubes = LoadingImage
+        Normal = LoadingImage
+        Ninguno = LoadingImage
+        LOADING = LoadingImage
+        KeepWaitDialog = LoadingImage
+        InferiorLabelImportStructure = LoadingImage
+        [Default] = LoadingImage
+        DEFULAT = LoadingImage
+        CenterParent = LoadingImage
+        Background = LoadingImage
+        Angular = LoadingImage
+        Always = LoadingImage
     End Enum
 #End Region
 

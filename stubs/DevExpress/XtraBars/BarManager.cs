@@ -76,7 +76,7 @@ namespace DevExpress.XtraBars
             if (initializing > 0) initializing--;
             Build();
         }
-        public bool TransparentEditorsMode { get; set; }
+        public DevExpress.Utils.DefaultBoolean TransparentEditorsMode { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public bool UseAltKeyForMenu { get; set; } = true;
         public bool UseF10KeyForMenu { get; set; } = true;
 

@@ -21,7 +21,7 @@ namespace DevExpress.XtraBars.Navigation
 
         public NavigationPageCollection Pages { get { return pages; } }
         public Size RegularSize { get; set; }
-        public bool AllowCollapse { get; set; }
+        public DevExpress.Utils.DefaultBoolean AllowCollapse { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
 
         public NavigationPageBase SelectedPage
         {

@@ -6,11 +6,11 @@ namespace DevExpress.XtraGrid.Columns
         public AutoFilterCondition AutoFilterCondition { get; set; }
         public bool AllowFilter { get; set; } = true;
         public bool AllowAutoFilter { get; set; } = true;
-        public bool ImmediateUpdatePopupDateFilterOnDateChange { get; set; }
-        public bool ImmediateUpdatePopupDateFilterOnCheck { get; set; }
+        public DevExpress.Utils.DefaultBoolean ImmediateUpdatePopupDateFilterOnDateChange { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
+        public DevExpress.Utils.DefaultBoolean ImmediateUpdatePopupDateFilterOnCheck { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public bool ImmediateUpdateAutoFilter { get; set; } = true;
-        public bool FilterBySortField { get; set; }
-        public bool AllowFilterModeChanging { get; set; }
+        public DevExpress.Utils.DefaultBoolean FilterBySortField { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
+        public DevExpress.Utils.DefaultBoolean AllowFilterModeChanging { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
 
     }
 }

@@ -109,7 +109,7 @@ namespace DevExpress.XtraGrid.Views.Base
             col.FillWeight = Math.Max(1, c.Width);
             col.Tag = c;
             col.ReadOnly = !c.OptionsColumn.AllowEdit || c.OptionsColumn.ReadOnly;
-            col.SortMode = c.OptionsColumn.AllowSort ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;
+            col.SortMode = c.OptionsColumn.AllowSort != Utils.DefaultBoolean.False ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;
             c.AppearanceCell.ApplyTo(col.DefaultCellStyle);
             if (c.AppearanceCell.Options.UseTextOptions || c.AppearanceCell.TextOptions.HAlignment != Utils.HorzAlignment.Default)
                 col.DefaultCellStyle.Alignment = ToCellAlignment(c.AppearanceCell.TextOptions.HAlignment);

@@ -14,7 +14,7 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         public bool CopyToClipboardWithColumnHeaders { get; set; } = true;
         public bool AutoExpandAllGroups { get; set; }
-        public bool AlignGroupSummaryInGroupRow { get; set; }
+        public DevExpress.Utils.DefaultBoolean AlignGroupSummaryInGroupRow { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
 
     }
 }

@@ -5,7 +5,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     public class GridOptionsMenu
     {
         public bool EnableGroupPanelMenu { get; set; } = true;
-        public bool ShowAddNewSummaryItem { get; set; }
+        public DevExpress.Utils.DefaultBoolean ShowAddNewSummaryItem { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public bool ShowAutoFilterRowItem { get; set; } = true;
         public bool ShowFooterItem { get; set; }
         public bool ShowGroupSortSummaryItems { get; set; } = true;

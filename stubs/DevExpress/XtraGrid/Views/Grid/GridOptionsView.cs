@@ -24,7 +24,7 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         public DevExpress.Utils.DefaultBoolean ShowPreviewRowLines { get; set; }
         public bool ShowGroupedColumns { get; set; }
-        public bool ShowErrorPanel { get; set; }
+        public DevExpress.Utils.DefaultBoolean ShowErrorPanel { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public NewItemRowPosition NewItemRowPosition { get; set; }
 
         public DevExpress.Utils.DefaultBoolean ShowHorizontalLines { get; set; }

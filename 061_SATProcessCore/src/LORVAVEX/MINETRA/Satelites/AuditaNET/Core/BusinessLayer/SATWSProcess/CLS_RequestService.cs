@@ -115,7 +115,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         /// Sends the envelope (and the package, in Base64) to a method of the service and returns
         /// the answer envelope.
         /// </summary>
-        private XDocument Send(string Method, XDocument Call, byte[] Package)
+        protected XDocument Send(string Method, XDocument Call, byte[] Package)
         {
             Dictionary<string, string> parameters = new Dictionary<string, string> { { "xmlCall", Call.ToString(SaveOptions.DisableFormatting) } };
             if (Package != null)
