@@ -22,7 +22,6 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using LORVAVEX.EVRERA.Classes;
-using GlobalCONFIG = LORVAVEX.EVRERA.GLOBAL.CONFIG;
 
 namespace AuditaNET.Forms
 {
@@ -966,7 +965,7 @@ namespace AuditaNET.Forms
                         _values.Add(_ids);
 
                         CLS_Report _report = new CLS_Report();
-                        _report.connectionString = GlobalCONFIG.SystemConnectionString ;
+                        _report.connectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString ;
                         _report.PerformReport(_reportInfo.Id, _values);
                     }
                 }
@@ -1127,7 +1126,7 @@ namespace AuditaNET.Forms
                                             Directory.CreateDirectory(string.Format("{0}\\RPT\\", Environment.CurrentDirectory));
                                         }
 
-                                        ReportDocument cryRpt = CLS_Report.LoadRPT(_reportBAL.GetRPTFilePath(string.Format("{0}\\RPT\\", Environment.CurrentDirectory), _reportInfo.Id), _hTable, GlobalCONFIG.SystemConnectionString);
+                                        ReportDocument cryRpt = CLS_Report.LoadRPT(_reportBAL.GetRPTFilePath(string.Format("{0}\\RPT\\", Environment.CurrentDirectory), _reportInfo.Id), _hTable, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
                                         // Serie and Folio are joined with no separator. Two
                                         // records with the same pair write to the same file.
                                         string fileName = string.Format("{0}{1}.pdf", _gInfo.Serie, _gInfo.Folio);

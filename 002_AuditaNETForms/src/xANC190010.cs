@@ -375,7 +375,7 @@ namespace AuditaNET.Forms
                                 // processes user input, so other events on this form can run in
                                 // the middle of the import.
                                 Application.DoEvents();
-                                var Entidad = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo();
+                                var Entidad = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo();
                                 var DataRw = ((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row;
 
                                 Entidad.Code = DataRw["Clave"].ToString();
@@ -418,7 +418,7 @@ namespace AuditaNET.Forms
                             {
                                 splashScreenManager1.SetWaitFormDescription((i + 1) + " de " + TempGridCheckMarkSelection.SelectedCount);
                                 Application.DoEvents();
-                                var Entidad = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo();
+                                var Entidad = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo();
                                 var DataRw = ((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row;
 
 
@@ -469,7 +469,7 @@ namespace AuditaNET.Forms
                             {
                                 splashScreenManager1.SetWaitFormDescription((i + 1) + " de " + TempGridCheckMarkSelection.SelectedCount);
                                 Application.DoEvents();
-                                var Entidad = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo();
+                                var Entidad = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo();
                                 var DataRw = ((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row;
 
                                 Entidad.Code = DataRw["Clave"].ToString();

@@ -25,7 +25,16 @@ namespace SATProcessCore.EntityObjects.SATWSProcess
         public enum Tipo
         {
             Emitidos,
-            Recibidos
+            Recibidos,
+            // the names AuditaNET's windows give the two kinds
+            Emitido = Emitidos,
+            Recibido = Recibidos,
+            EMITIDOS = Emitidos,
+            RECIBIDOS = Recibidos,
+            Emisor = Emitidos,
+            Receptor = Recibidos,
+            Invoices = Emitidos,
+            Receive = Recibidos
         }
 
         public enum TEstatus
