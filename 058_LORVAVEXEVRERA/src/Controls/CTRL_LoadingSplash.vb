@@ -201,6 +201,7 @@ Public Class CTRL_LoadingSplash
         eChargingOneTask = LoadingImage
         GetView = LoadingImage
         TypeCube = LoadingImage
+        Specific = LoadingImage
         ''' <summary>The loading styles AuditaNET's windows name: its progress bars and marquee, else the loading image.</summary>
         Progress = ProgressBar
         ltProgressBar = ProgressBar

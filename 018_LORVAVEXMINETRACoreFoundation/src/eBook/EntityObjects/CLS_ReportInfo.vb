@@ -57,6 +57,7 @@ Public Class CLS_ReportInfo
         CTE
         Horizontal
         none = ReportesDeUsuario
+        Facturacion
     End Enum
 
     Public Property Id As Integer
