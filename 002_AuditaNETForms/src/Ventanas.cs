@@ -544,3 +544,35 @@ namespace AuditaNET.Forms.Talvatec
         public SatelliteType CurrentSatellite { get; set; }
     }
 }
+
+namespace AuditaNET.Forms.Graficas
+{
+    /// <summary>ANCY.</summary>
+    public class xANR150010 : eBookGeneralRibbonForm
+    {
+    }
+}
+
+namespace AuditaNET.Forms.Clasificaciones
+{
+    /// <summary>
+    /// Deleting a classification that still has invoices (the classifications window): Yes releases its invoices,
+    /// then the classification is deleted.
+    /// </summary>
+    public class xANC340010 : XtraForm
+    {
+        public LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_AgrupacionesInfo AgrupacionInfo { get; set; }
+
+        public xANC340010()
+        {
+            Text = "Eliminar agrupación";
+            Width = 420;
+            Height = 120;
+            StartPosition = FormStartPosition.CenterParent;
+            Label message = new Label() { Dock = DockStyle.Fill, TextAlign = System.Drawing.ContentAlignment.MiddleCenter };
+            Controls.Add(message);
+            DialogLayout.AddButtons(this, true, DialogResult.Yes);
+            Load += (s, e) => message.Text = string.Format("La agrupación {0} tiene comprobantes asignados. ¿Liberarlos y eliminarla?", AgrupacionInfo?.Nombre);
+        }
+    }
+}

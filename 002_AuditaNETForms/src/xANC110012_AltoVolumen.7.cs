@@ -8,8 +8,6 @@ using DevExpress.XtraGrid.Columns;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using DALLogic = LORVAVEX.MINETRA.Satelites.GuardataPasarela.DataAccess.DALLogic;
-using ERRORES = LORVAVEX.MINETRA.Satelites.Procnasa.Core.Logic.ERRORES;
 using System.IO.Compression;
 using DevExpress.XtraEditors;
 

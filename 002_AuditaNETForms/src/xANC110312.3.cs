@@ -51,7 +51,6 @@ using DevExpress.Spreadsheet;
 using DevExpress.XtraScheduler.Xml;
 using DevExpress.Spreadsheet.Charts;
 using LORVAVEX.MINETRA.WinForms;
-using AuditaNET.Forms.Crear_Facturación;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 
 namespace AuditaNET.Forms

@@ -752,7 +752,7 @@ namespace AuditaNET.Forms
                     // reaches 23:59:58 or later.
                     TimeSpan final = finalDate - initialDate ;
 
-                } while (final.TotalSeconds > 1);
+                } while ((finalDate - initialDate).TotalSeconds > 1);
 
                 // Logs the day's total found. A logging failure is ignored and does not stop the
                 // import.
@@ -1038,7 +1038,7 @@ namespace AuditaNET.Forms
                     }
 
                     TimeSpan final = finalDate - initialDate;
-                } while (final.TotalSeconds > 1);
+                } while ((finalDate - initialDate).TotalSeconds > 1);
 
                 try
                 {

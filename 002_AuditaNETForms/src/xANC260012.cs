@@ -59,7 +59,6 @@ using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using DevExpress.Data;
 using LORVAVEX.MINETRA.CoreFoundation;
 using DevExpress.XtraGrid.Skins;
-using ByteArrayUtil = LORVAVEX.EVRERA.Utils.ByteArrayUtil;
 using DevExpress.XtraGrid.Menu;
 using DevExpress.XtraGrid.Printing;
 using DevExpress.Data.Filtering;

@@ -59,13 +59,14 @@ namespace SpreadsheetGear
                 if (sheet.Values.Count == 0) continue;
                 int lastRow = sheet.Values.Keys.Max(k => k.Row), lastColumn = sheet.Values.Keys.Max(k => k.Column);
                 bool text = (flags & (Data.GetDataFlags.FormattedText | Data.GetDataFlags.NoColumnTypes)) != 0;
+                bool headers = (flags & Data.GetDataFlags.NoColumnHeaders) == 0;
                 for (int c = 1; c <= lastColumn; c++)
                 {
-                    var name = Convert.ToString(sheet.Get(1, c));
+                    var name = headers ? Convert.ToString(sheet.Get(1, c)) : null;
                     if (string.IsNullOrEmpty(name) || table.Columns.Contains(name)) name = "Column" + c;
                     table.Columns.Add(name, text ? typeof(string) : typeof(object));
                 }
-                for (int r = 2; r <= lastRow; r++)
+                for (int r = headers ? 2 : 1; r <= lastRow; r++)
                 {
                     var row = table.NewRow();
                     for (int c = 1; c <= lastColumn; c++)

@@ -7,11 +7,10 @@ using DevExpress.XtraLayout.Utils;
 using System;
 using System.Data;
 using System.Windows.Forms;
-using FilterType = AuditaNET.Forms.Articulo69.Filters.FilterType;
 
 namespace AuditaNET.Forms.Articulo69
 {
-    public partial class xANP200111 : XtraForm
+    public partial class xANP200111 : DevExpress.XtraEditors.XtraForm
     {
         /// <summary>
         /// Both selection fields are cleared first, so a focused row that is null or has no usable

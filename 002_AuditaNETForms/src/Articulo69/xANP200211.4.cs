@@ -11,7 +11,6 @@ using DevExpress.XtraEditors;
 using IOFile = System.IO.File;
 using Path = System.IO.Path;
 using FileInfo = System.IO.FileInfo;
-using SatWebServiceValidation = LORVAVEX.MINETRA.Webservice.SatWebServiceValidation;
 using System.Data;
 
 namespace AuditaNET.Forms.Articulo69

@@ -77,7 +77,7 @@ namespace AuditaNET.Forms.Clasificaciones
             }
             // A new classification is prefilled with the Origen and TipoComprobante of the current
             // selection. Both stay empty when nothing is selected.
-            xANC300010 f = new xANC300010() { Origen = strOrigen, TipoComprobante=strTipoComprobante };
+            Grupos.xANC300010 f = new Grupos.xANC300010() { Origen = strOrigen, TipoComprobante=strTipoComprobante };
             f.ShowDialog();
             // The tree is reloaded whatever the dialog result, so cancelled edits also refresh the
             // view.
@@ -91,7 +91,7 @@ namespace AuditaNET.Forms.Clasificaciones
                 {
                     if (m_SelectedAgrupation.IsDefault == false)
                     {
-                        xANC300010 f = new xANC300010();
+                        Grupos.xANC300010 f = new Grupos.xANC300010();
                         f.AgrupacionInfo = m_SelectedAgrupation;
                         f.ShowDialog();
                         LoadAgrupaciones();

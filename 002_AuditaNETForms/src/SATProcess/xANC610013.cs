@@ -18,7 +18,6 @@ using LORVAVEX.MINETRA.WinForms;
 using static LORVAVEX.EVRERA.GLOBAL;
 using DevExpress.Utils;
 using DevExpress.XtraTreeList;
-using LORVAVEX.EVRERA.DataAccess.Procesos.BancaElectrónica;
 
 namespace AuditaNET.Forms.SATProcess
 {

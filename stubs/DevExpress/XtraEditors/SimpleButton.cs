@@ -12,6 +12,7 @@ namespace DevExpress.XtraEditors
         readonly AppearanceObject appearance = new AppearanceObject();
         object imageList;
         int imageIndex = -1;
+        public bool AutoWidthInLayoutControl { get; set; }
 
         public SimpleButton()
         {

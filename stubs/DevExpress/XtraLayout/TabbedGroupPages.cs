@@ -13,6 +13,11 @@ namespace DevExpress.XtraLayout
             foreach (var g in groups) Add(g);
         }
 
+        public void AddRange(BaseLayoutItem[] items)
+        {
+            foreach (var g in items) Add((LayoutControlGroup)g);
+        }
+
         public LayoutControlGroup Add() { var g = new LayoutControlGroup(); Add(g); return g; }
 
         protected override void InsertItem(int index, LayoutControlGroup item)

@@ -7,6 +7,7 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using DevExpress.Utils;
+using PivotSummaryType = DevExpress.Data.PivotGrid.PivotSummaryType;
 
 namespace DevExpress.XtraPivotGrid
 {

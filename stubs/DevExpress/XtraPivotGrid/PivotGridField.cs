@@ -1,6 +1,7 @@
 // Stand-in for DevExpress DevExpress.XtraPivotGrid.PivotGridField, written from this project's callers.
 using System.ComponentModel;
 using DevExpress.Utils;
+using PivotSummaryType = DevExpress.Data.PivotGrid.PivotSummaryType;
 
 namespace DevExpress.XtraPivotGrid
 {

@@ -1,4 +1,7 @@
 // Stand-in for DevExpress DevExpress.XtraPivotGrid.PivotGridFieldSortBySummaryInfo, written from this project's callers.
+// the fields' summary as the designers name it (DevExpress.Data.PivotGrid)
+using PivotSummaryType = DevExpress.Data.PivotGrid.PivotSummaryType;
+
 namespace DevExpress.XtraPivotGrid
 {
     public class PivotGridFieldSortBySummaryInfo

@@ -4,5 +4,5 @@ using System;
 namespace SpreadsheetGear.Data
 {
     [Flags]
-    public enum GetDataFlags { None = 0, FormattedText = 1, NoColumnTypes = 2 }
+    public enum GetDataFlags { None = 0, FormattedText = 1, NoColumnTypes = 2, NoColumnHeaders = 4 }
 }

@@ -4,5 +4,5 @@ using System;
 namespace SpreadsheetGear.Data
 {
     [Flags]
-    public enum SetDataFlags { None = 0, AllText = 1, AllAsText = AllText, NoColumnHeaders = 2 }
+    public enum SetDataFlags { None = 0, AllText = 1, AllAsText = AllText, AllAsString = AllText, NoColumnHeaders = 2 }
 }

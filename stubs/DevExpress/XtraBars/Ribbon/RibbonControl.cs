@@ -50,6 +50,9 @@ namespace DevExpress.XtraBars.Ribbon
         public RibbonPageCategoryCollection PageCategories { get { return pageCategories; } }
         public BarManagerCategoryCollection Categories { get; } = new BarManagerCategoryCollection();
         public RibbonQuickAccessToolbar Toolbar { get { return toolbar; } }
+        /// <summary>The items shown beside the page tabs: here, on the top strip after the quick-access toolbar.</summary>
+        public BarItemLinkCollection PageHeaderItemLinks { get; } = new BarItemLinkCollection();
+        public RibbonMdiMergeStyle MdiMergeStyle { get; set; }
         public BarButtonItem ExpandCollapseItem { get; private set; }
         public BarEditItem SearchEditItem { get; private set; }
         public BarItemImageOptions ApplicationButtonImageOptions { get; } = new BarItemImageOptions();
@@ -114,6 +117,7 @@ namespace DevExpress.XtraBars.Ribbon
                     top.Items.Add(app);
                 }
                 BarRenderer.Fill(top.Items, toolbar.ItemLinks, Images, LargeImages, false, false);
+                BarRenderer.Fill(top.Items, PageHeaderItemLinks, Images, LargeImages, false, false);
                 top.Visible = top.Items.Count > 0;
                 foreach (TabPage old in tabs.TabPages) foreach (Control c in old.Controls) c.Dispose();
                 tabs.TabPages.Clear();

@@ -9,7 +9,7 @@ namespace DevExpress.XtraEditors.Repository
 
         public DevExpress.XtraEditors.Controls.CheckStyles CheckStyle { get; set; }
         public DevExpress.XtraEditors.Controls.StyleIndeterminate NullStyle { get; set; }
-        public DevExpress.Utils.GroupElementLocation GlyphAlignment { get; set; }
+        public DevExpress.Utils.HorzAlignment GlyphAlignment { get; set; }
         public CheckEditImageOptions ImageOptions { get; } = new CheckEditImageOptions();
         public System.Drawing.Image PictureChecked { get { return ImageOptions.ImageChecked; } set { ImageOptions.ImageChecked = value; } }
         public System.Drawing.Image PictureUnchecked { get { return ImageOptions.ImageUnchecked; } set { ImageOptions.ImageUnchecked = value; } }

@@ -275,6 +275,10 @@ namespace DevExpress.XtraGrid.Views.Grid
             using (var s = System.IO.File.Create(path)) SaveLayoutToStream(s);
         }
 
+        public void SaveLayoutToXml(string path, DevExpress.Utils.OptionsLayoutBase options) { SaveLayoutToXml(path); }
+
+        public void RestoreLayoutFromXml(string path, DevExpress.Utils.OptionsLayoutBase options) { RestoreLayoutFromXml(path); }
+
         public void RestoreLayoutFromXml(string path)
         {
             using (var s = System.IO.File.OpenRead(path)) RestoreLayoutFromStream(s);
