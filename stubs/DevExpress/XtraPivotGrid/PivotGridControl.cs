@@ -7,7 +7,6 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using DevExpress.Utils;
-using PivotSummaryType = DevExpress.Data.PivotGrid.PivotSummaryType;
 
 namespace DevExpress.XtraPivotGrid
 {
@@ -140,15 +139,15 @@ namespace DevExpress.XtraPivotGrid
         static object Summary(PivotGridField f, List<object> records)
         {
             var values = records.Select(r => XtraEditors.ListSource.Field(r, f.FieldName)).Where(v => v != null && !(v is DBNull)).ToList();
-            if (f.SummaryType == PivotSummaryType.Count) return values.Count;
+            if (f.SummaryType == DevExpress.Data.PivotGrid.PivotSummaryType.Count) return values.Count;
             var nums = new List<decimal>();
             foreach (var v in values) { try { nums.Add(Convert.ToDecimal(v)); } catch (Exception) { } }
-            if (nums.Count == 0) return f.SummaryType == PivotSummaryType.Sum ? (object)0m : null;
+            if (nums.Count == 0) return f.SummaryType == DevExpress.Data.PivotGrid.PivotSummaryType.Sum ? (object)0m : null;
             switch (f.SummaryType)
             {
-                case PivotSummaryType.Min: return nums.Min();
-                case PivotSummaryType.Max: return nums.Max();
-                case PivotSummaryType.Average: return nums.Average();
+                case DevExpress.Data.PivotGrid.PivotSummaryType.Min: return nums.Min();
+                case DevExpress.Data.PivotGrid.PivotSummaryType.Max: return nums.Max();
+                case DevExpress.Data.PivotGrid.PivotSummaryType.Average: return nums.Average();
                 default: return nums.Sum();
             }
         }

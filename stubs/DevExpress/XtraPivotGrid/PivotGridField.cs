@@ -1,7 +1,6 @@
 // Stand-in for DevExpress DevExpress.XtraPivotGrid.PivotGridField, written from this project's callers.
 using System.ComponentModel;
 using DevExpress.Utils;
-using PivotSummaryType = DevExpress.Data.PivotGrid.PivotSummaryType;
 
 namespace DevExpress.XtraPivotGrid
 {
@@ -21,9 +20,9 @@ namespace DevExpress.XtraPivotGrid
         public bool Visible { get; set; } = true;
         public int Width { get; set; } = 100;
         public PivotSortOrder SortOrder { get; set; }
-        PivotSummaryType summaryType = PivotSummaryType.Sum;
+        DevExpress.Data.PivotGrid.PivotSummaryType summaryType = DevExpress.Data.PivotGrid.PivotSummaryType.Sum;
 
-        public PivotSummaryType SummaryType
+        public DevExpress.Data.PivotGrid.PivotSummaryType SummaryType
         {
             get { return summaryType; }
             set
