@@ -20,9 +20,9 @@ namespace DevExpress.XtraPivotGrid
         public bool Visible { get; set; } = true;
         public int Width { get; set; } = 100;
         public PivotSortOrder SortOrder { get; set; }
-        PivotSummaryType summaryType = PivotSummaryType.Sum;
+        DevExpress.Data.PivotGrid.PivotSummaryType summaryType = DevExpress.Data.PivotGrid.PivotSummaryType.Sum;
 
-        public PivotSummaryType SummaryType
+        public DevExpress.Data.PivotGrid.PivotSummaryType SummaryType
         {
             get { return summaryType; }
             set

@@ -5,6 +5,6 @@ namespace DevExpress.XtraPivotGrid
     {
         public PivotGridField Field { get; set; }
         public string FieldName { get; set; }
-        public PivotSummaryType SummaryType { get; set; }
+        public DevExpress.Data.PivotGrid.PivotSummaryType SummaryType { get; set; }
     }
 }
