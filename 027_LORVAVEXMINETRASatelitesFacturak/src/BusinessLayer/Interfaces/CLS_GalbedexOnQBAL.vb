@@ -812,18 +812,18 @@ Public Class CLS_GalbedexOnQBAL
                 series = New CLS_SerieInfo
                 ' ConnectionString here is the method parameter, which shadows the class property.
                 ' Series, branch and save therefore all use the database chosen for this table.
-                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SerieBAL With {.ConnectionString = ConnectionString}
+                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = ConnectionString}
                 'Modificaciones
                 series = serieb.GetSeriesBySerie(IIf(Not IsDBNull(RenvovikOnQConfig.Serie.ToString), RenvovikOnQConfig.Serie.ToString, serieb.GetSerie(1)))
 
                 Dim sucursal = New CLS_SurcursalInfo
 
-                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL With {.ConnectionString = ConnectionString}
+                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL With {.ConnectionString = ConnectionString}
 
                 sucursal = sucursalbal.GetSucursal(1)
                 prefactura.BookId = series.BookId
                 prefactura.Sucursal = sucursal
-                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL With {.ConnectionString = ConnectionString}
+                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL With {.ConnectionString = ConnectionString}
                 prefacturaBAL.Save(series, prefactura)
                 Return True
             End If
@@ -929,20 +929,20 @@ Public Class CLS_GalbedexOnQBAL
             prefactura.TotalImporte = prefactura.Subtotal + prefactura.ISHImporte + prefactura.TotalIva
             If Not ConfiguracionGalbedexOnQ.FacturaMasDeUnaRazonSocial Then
                 series = New CLS_SerieInfo
-                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SerieBAL
+                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
                 'Modificaciones
 
                 series = serieb.GetSeriesBySerie(IIf(Not IsDBNull(ConfiguracionGalbedexOnQ.Serie.ToString), ConfiguracionGalbedexOnQ.Serie.ToString, serieb.GetSerie(1)))
 
                 Dim sucursal = New CLS_SurcursalInfo
 
-                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL
+                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL
 
                 sucursal = sucursalbal.GetSucursal(1)
                 prefactura.BookId = series.BookId
                 prefactura.Sucursal = sucursal
 
-                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL
+                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
                 prefacturaBAL.Save(series, prefactura)
             End If
 
@@ -1435,12 +1435,12 @@ Public Class CLS_GalbedexOnQBAL
 
         Dim sucursal As New CLS_SurcursalInfo
 
-        Dim sucursalbal As New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL
+        Dim sucursalbal As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL
 
         sucursal = sucursalbal.GetSucursal(1)
         prefactura.BookId = series.BookId
         prefactura.Sucursal = sucursal
-        Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL
+        Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
         prefacturaBAL.Save(series, prefactura)
 
 
@@ -1824,7 +1824,7 @@ Public Class CLS_GalbedexOnQBAL
                 prefactura.TotalImporte = prefactura.Subtotal + prefactura.ISHImporte + prefactura.TotalIva
                 Dim series = New CLS_SerieInfo
                 'Modificaciones
-                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SerieBAL With {.ConnectionString = Me.ConnectionString}
+                Dim serieb = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = Me.ConnectionString}
 
                 ' A relative path, so File.Exists checks the current working directory, not
                 ' Application.StartupPath as the NASASAHF.exe check does. Without the file only
@@ -1842,7 +1842,7 @@ Public Class CLS_GalbedexOnQBAL
                 prefactura.Serie = series
 
                 Dim sucursal = New CLS_SurcursalInfo
-                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_SucursalBAL With {.ConnectionString = Me.ConnectionString}
+                Dim sucursalbal = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SucursalBAL With {.ConnectionString = Me.ConnectionString}
 
                 sucursal = sucursalbal.GetSucursal(1)
                 prefactura.BookId = series.BookId
@@ -1863,7 +1863,7 @@ Public Class CLS_GalbedexOnQBAL
                     End If
                 End If
 
-                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_OperacionBAL
+                Dim prefacturaBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
                 prefacturaBAL.ConnectionString = Me.ConnectionString
                 ' Relies on MOD_General.gGeneralConfig being loaded already. AddConceptoAFactura
                 ' loads it only when a catalog match builds a line.
