@@ -87,7 +87,7 @@ Partial Public Class ComprobanteImportForm
 
             Dim dtInicio As Date = CDate(FiniTextEdit.EditValue)
             Dim dtFinal As Date = CDate(FfinTextEdit.EditValue)
-            gConfiguracionWSBAL = New Core.BusinessLayer.CLS_gConfiguracionWS_BAL
+            gConfiguracionWSBAL = New CLS_gConfiguracionWS_BAL
             Dim ConfiguracionInfo As Facturak.Entities.Guardata.CLS_gConfiguracionWS_Info
             ConfiguracionInfo = gConfiguracionWSBAL.GetEntityObject()
             If ConfiguracionInfo Is Nothing Then
@@ -284,7 +284,7 @@ Partial Public Class ComprobanteImportForm
     End Sub
     Function ConnectionWS() As SI_ListaXML_OBClient
         Try
-            gConfiguracionWSBAL = New Core.BusinessLayer.CLS_gConfiguracionWS_BAL
+            gConfiguracionWSBAL = New CLS_gConfiguracionWS_BAL
             Dim ConfiguracionInfo As Facturak.Entities.Guardata.CLS_gConfiguracionWS_Info
             ConfiguracionInfo = gConfiguracionWSBAL.GetEntityObject()
             If ConfiguracionInfo Is Nothing Then

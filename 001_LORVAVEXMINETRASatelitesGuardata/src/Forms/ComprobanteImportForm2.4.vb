@@ -24,8 +24,8 @@ Partial Public Class ComprobanteImportForm2
 
         Dim BAL As New BusinessLayer.CLS_gMaestraBAL With {.ConnectionString = CONFIG.SystemConnectionString}
         Dim gComprobanteBAL As New BusinessLayer.CLS_gComprobanteBAL With {.ConnectionString = CONFIG.SystemConnectionString}
-        Dim gTrasladosBAL As New BusinessLayer.CLS_gTrasladosBAL With {.ConnectionString = CONFIG.SystemConnectionString}
-        Dim gRetencionesBAL As New BusinessLayer.CLS_gRetencionesBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim gTrasladosBAL As New CLS_gTrasladosBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim gRetencionesBAL As New CLS_gRetencionesBAL With {.ConnectionString = CONFIG.SystemConnectionString}
         Dim IoXMLBAL As New BusinessLayer.CLS_IoXMLBAL With {.ConnectionString = CONFIG.SystemConnectionString}
 
         Try
@@ -177,7 +177,7 @@ Partial Public Class ComprobanteImportForm2
                             If ComplementoComercioExterior IsNot Nothing Then
                                 If ComplementoComercioExterior.Count > 0 Then
                                     'Guardar tambien en gMaestra el de comercio exterior
-                                    Dim ComercioExteriorBAL = New BusinessLayer.CLS_gComercioExteriorBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+                                    Dim ComercioExteriorBAL = New CLS_gComercioExteriorBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                                     ' The order matters. The goods need the saved
                                     ' ComercioExteriorId, and their descriptions need each
                                     ' MercanciaId.

@@ -83,7 +83,7 @@ Namespace Forms
         ' if the dialog was closed without creating one.
         Dim LastDocumentId As Integer = BusinessBAL.GetLastAssignedDocumentNumber("gGruposNombre")
 
-        Dim GruposNombresBAL As New Core.BusinessLayer.CLS_GruposNombresBAL
+        Dim GruposNombresBAL As New CLS_GruposNombresBAL
         Dim GruposNombresInfo As New Facturak.Entity.CLS_GruposNombresInfo
         GruposNombresInfo = GruposNombresBAL.GetEntityObjects(LastDocumentId)
 
@@ -121,7 +121,7 @@ Namespace Forms
     End Sub
 
     Private Sub LoadNombres()
-      Dim GruposNombres As New Core.BusinessLayer.CLS_GruposNombresBAL
+      Dim GruposNombres As New CLS_GruposNombresBAL
       Dim ListGruposNombres As List(Of Facturak.Entity.CLS_GruposNombresInfo) = GruposNombres.GetEntityObjects(Me.MesProceso, Me.AnioProceso)
       Me.NombreTextEdit.Properties.DataSource = ListGruposNombres
     End Sub

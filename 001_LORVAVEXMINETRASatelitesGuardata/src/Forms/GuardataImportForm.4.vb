@@ -364,7 +364,7 @@ Namespace Forms
                             ' it. It is built only for the first selected record, even when
                             ' several are printed. If the report throws, the delete is skipped and
                             ' the QR row remains.
-                            Dim bal = New BusinessLayer.CLS_QRCodeBAL()
+                            Dim bal = New CLS_QRCodeBAL()
                             Dim oCLS_gComprobanteBALs = New BusinessLayer.CLS_gComprobanteBAL()
                             Dim oCLS_gComprobanteInfos As CLS_gComprobanteInfo = oCLS_gComprobanteBALs.GetEntityObject(oCLS_gMaestraInfo.ID)
                             If Not IsNothing(oCLS_gComprobanteInfos) Then
@@ -492,7 +492,7 @@ Namespace Forms
                 bEnableEvents = False
                 Try
                     Cursor = Cursors.WaitCursor
-                    Dim oAgrupacionesBAL As New BusinessLayer.CLS_AgrupacionesBAL
+                    Dim oAgrupacionesBAL As New CLS_AgrupacionesBAL
                     If CtrL_GeneralAgrupaciones1.AgrupacionIdList IsNot Nothing AndAlso CtrL_GeneralAgrupaciones1.AgrupacionIdList.Count = 1 Then
                         Dim oAgrupacion As CLS_AgrupacionesInfo = oAgrupacionesBAL.GetEntityObjects(CtrL_GeneralAgrupaciones1.AgrupacionIdList(0))
 

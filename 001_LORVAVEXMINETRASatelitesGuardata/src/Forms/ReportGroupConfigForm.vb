@@ -92,7 +92,7 @@ Public Class ReportGroupConfigForm
                         oCLS_Button.Save(oButtonInfo)
                         ' Written only after Save returns, so a failed save leaves no log entry.
                         ' Edits are not logged.
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_BitacoraBAL.PushBitacora("Publicacion de reporte", oButtonInfo.Description, "", 0, " OK", "", "")
+                        CLS_BitacoraBAL.PushBitacora("Publicacion de reporte", oButtonInfo.Description, "", 0, " OK", "", "")
                         MessageBox.Show("Reporte guardado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         ' Reload so the new row appears in the grid.
                         LoadData()

@@ -152,7 +152,7 @@ Public Class UnpostedVouchersForm
             Dim ItemList As New List(Of Facturak.Entity.CLS_gMaestraInfo)
 
             Dim grupoComprobante As String = String.Empty
-            Dim agrupacionesBAL = New Core.BusinessLayer.CLS_AgrupacionesBAL
+            Dim agrupacionesBAL = New CLS_AgrupacionesBAL
             Dim agrupacionesList = agrupacionesBAL.GetEntityObjects()
             AgrupacionRepositoryItemLookUpEdit.DataSource = agrupacionesList
             AgrupacionRepositoryItemLookUpEdit.DisplayMember = "Nombre"
