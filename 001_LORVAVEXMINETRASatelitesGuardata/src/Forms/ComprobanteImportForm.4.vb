@@ -148,7 +148,7 @@ Partial Public Class ComprobanteImportForm
 
                         ' A payment-type document also saves its payment complement when it
                         ' arrives through the payroll path.
-                        If c.TipoDeComprobante = cfdv3_3.c_TipoDeComprobante.P Then
+                        If c.TipoDeComprobante = Facturak.c_TipoDeComprobante.P Then
                             ReciboBAL.Save3_3Pagos(Row("FullFileName"), maestraId, gMaestraBAL.ConnectionString, True)
                         End If
 
@@ -169,7 +169,7 @@ Partial Public Class ComprobanteImportForm
                 Next
 
             End If
-        ElseIf c.TipoDeComprobante = cfdv3_3.c_TipoDeComprobante.P Then
+        ElseIf c.TipoDeComprobante = Facturak.c_TipoDeComprobante.P Then
 
             Dim cpBAL As New CLS_ComplementosPagosBAL()
             Dim listPagos As List(Of CLS_Pago) = cpBAL.GetListPagosFromXML(Row("FullFileName"), True)

@@ -52,7 +52,7 @@ Partial Public Class ComprobanteImportForm2
                         ' so that it goes through the Catch and the error folder.
                         If gMaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
 
-                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+                        Dim ReciboBAL = New CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                         ' The receipt is saved first so that ClaveNomina is on the master object
                         ' before it is saved. TipoNomina reads the first concept, so a payroll
                         ' file with no concepts fails into the Catch.
@@ -111,7 +111,7 @@ Partial Public Class ComprobanteImportForm2
                         ' The discount and the ISH tax have to be set before BAL.save, because the
                         ' master record is written only once.
                         gMaestraInfo.Descuento = GetDescuento32(Comprobante)
-                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+                        Dim ReciboBAL = New CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
 
 
                         IoXMLBAL.SetImpuestoISH(gMaestraInfo, Comprobante)

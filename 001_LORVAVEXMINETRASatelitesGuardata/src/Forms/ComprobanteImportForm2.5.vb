@@ -169,7 +169,7 @@ Partial Public Class ComprobanteImportForm2
                             Next
                         End If
 
-                        If _3_3.TipoDeComprobante = cfdv3_3.c_TipoDeComprobante.pago Then
+                        If _3_3.TipoDeComprobante = Facturak.c_TipoDeComprobante.pago Then
                             ' Guardar los complementos de pago
                             CLS_ReciboBAL.Save3_3Pagos(Row!FullFileName, _Id, CLS_gMaestraBAL.ConnectionString, True)
                         End If
@@ -188,7 +188,7 @@ Partial Public Class ComprobanteImportForm2
                     GmaestraInfo.ID = 0
                 Next
             Else
-                If _3_3.TipoDeComprobante = cfdv3_3.c_TipoDeComprobante.pago Then
+                If _3_3.TipoDeComprobante = Facturak.c_TipoDeComprobante.pago Then
                     Dim _CLS_ComplementosPagosBAL As New CLS_ComplementosPagosBAL With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
                     Dim pagosInfo As List(Of CLS_Pago) = _CLS_ComplementosPagosBAL.GetListPagosFromXML(Row!FullFileName, True)
                     If pagosInfo IsNot Nothing Then

@@ -3,7 +3,7 @@ Imports CFDLib.Functions
 
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
-Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv2_2
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv2_2
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos
 
 Namespace Forms

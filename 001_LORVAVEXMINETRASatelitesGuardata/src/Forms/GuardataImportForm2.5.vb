@@ -185,7 +185,7 @@ Namespace Forms
                             Next
                         End If
 
-                        If Comprobante.TipoDeComprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.c_TipoDeComprobante.P Then
+                        If Comprobante.TipoDeComprobante = Facturak.c_TipoDeComprobante.P Then
                             Call ReciboBAL.Save3_3Pagos(CType(Row("FullFileName"), String), GMaestraID, GMaestraBAL.ConnectionString, True)
                         End If
 
@@ -208,7 +208,7 @@ Namespace Forms
 
             Else
                 'No es Recibo y ya tenemos el gMaestraInfo así que vamos a checar si es de Pago
-                If Comprobante.TipoDeComprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.c_TipoDeComprobante.P Then 'Complemento de pagos
+                If Comprobante.TipoDeComprobante = Facturak.c_TipoDeComprobante.P Then 'Complemento de pagos
                     Dim ComplementoPagosBal As New CLS_ComplementosPagosBAL
                     ' A Nothing result skips this whole branch, so no log message or IdgMaestra is
                     ' set.

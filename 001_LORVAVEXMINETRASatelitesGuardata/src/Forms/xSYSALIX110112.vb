@@ -467,7 +467,7 @@ Public Class xSYSALIX110112
                         Catch ex As Exception
 
                             Try
-                                Dim importFailInfo As New CLS_gImportFail_Info()
+                                Dim importFailInfo As New Facturak.Entity.CLS_gImportFail_Info()
                                 With importFailInfo
                                     .UUID = CStr(row("UUID"))
                                     .Serie = CStr(row("Serie"))
@@ -699,13 +699,13 @@ Public Class xSYSALIX110112
                 ' Source codes map to the CFDI 3.3 voucher type enum names I, E, P and T.
                 Select Case ComprobanteRow("TipoComprobante").ToString.ToUpper
                     Case "IN"
-                        DestRow("TipoComprobante") = cfdv3_3.c_TipoDeComprobante.I.ToString()
+                        DestRow("TipoComprobante") = Facturak.c_TipoDeComprobante.I.ToString()
                     Case "EG"
-                        DestRow("TipoComprobante") = cfdv3_3.c_TipoDeComprobante.E.ToString()
+                        DestRow("TipoComprobante") = Facturak.c_TipoDeComprobante.E.ToString()
                     Case "PY"
-                        DestRow("TipoComprobante") = cfdv3_3.c_TipoDeComprobante.P.ToString
+                        DestRow("TipoComprobante") = Facturak.c_TipoDeComprobante.P.ToString
                     Case "TR"
-                        DestRow("TipoComprobante") = cfdv3_3.c_TipoDeComprobante.T.ToString
+                        DestRow("TipoComprobante") = Facturak.c_TipoDeComprobante.T.ToString
                     Case Else
                         MessageAdd(MsgStr, "El tipo de comprobante no tiene el valor esperado: IN-Ingreso, EG-Egreso, PY-Pago, TR-Traslado.")
                 End Select

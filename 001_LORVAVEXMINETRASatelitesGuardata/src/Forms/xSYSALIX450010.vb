@@ -134,11 +134,11 @@ Public Class xSYSALIX450010
             If i < totalCount Then
                 'Write XML to temp or into database
                 Dim XMLIO As New CLS_IoXMLBAL
-                XMLIO.BitacoraInfo = New Multiempresa.CLS_BitacoraMultiempresa_Info()
+                XMLIO.BitacoraInfo = New CLS_BitacoraMultiempresa_Info()
                 XMLIO.BitacoraInfo.FechaEjecucion = Date.Now
                 XMLIO.BitacoraInfo.FechaFin = Date.Now
                 XMLIO.BitacoraInfo.FechaInicio = Date.Now
-                XMLIO.BitacoraDetails = New List(Of Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo)
+                XMLIO.BitacoraDetails = New List(Of CLS_BitacoraMultiempresa_Info.detailsInfo)
                 ' The log is saved once in the Finally below.
                 XMLIO.GuardarBitacora = False
                 Dim FilesProcessed As New List(Of String)
