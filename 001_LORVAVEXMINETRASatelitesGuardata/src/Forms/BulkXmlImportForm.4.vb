@@ -282,7 +282,7 @@ Partial Public Class BulkXmlImportForm
                                         Dim ListadoImpRetenidos As List(Of CLS_gRetencionesInfo) = If(VersionXML = "3.2", gDal.GetImpuestosRetenidos32G(NewComprobante32), gDal.GetImpuestosRetenidos33G(NewComprobante3_3))
                                         ' PagosList is Nothing for non-3.3 files. Its Count is
                                         ' only read inside the 3.3 branch below.
-                                        Dim PagosList As List(Of CLS_Pago) = If(VersionXML = "3.3", gDal.GetPagosG(cEBook), Nothing)
+                                        Dim PagosList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago) = If(VersionXML = "3.3", gDal.GetPagosG(cEBook), Nothing)
 
                                         If VersionXML = "3.2" Then
                                             Reporte = ActualBook.BuildDataBooksG(NewgMaestra, NewComprobanteInfo, ListadoImpTrasladados, ListadoImpRetenidos, PagosList,
@@ -313,7 +313,7 @@ Partial Public Class BulkXmlImportForm
                                                 Dim NewUUIDID As String = NewgMaestra.uuid
                                                 For pagosI = 0 To PagosList.Count - 1 Step 1
 
-                                                    Dim PagosListEx As New List(Of CLS_Pago)
+                                                    Dim PagosListEx As New List(Of Facturak.EntityObjects.Complementos.CLS_Pago)
                                                     PagosListEx.Add(PagosList.Item(pagosI))
                                                     If pagosI > 0 Then
                                                         NewgMaestra.uuid = String.Format("{0}-{1}", NewUUIDID, pagosI.ToString)

@@ -214,7 +214,7 @@ Namespace Forms
 
                                     Dim gTrasladosInfo_List As List(Of CLS_gTrasladosInfo)
                                     Dim gRetencionesInfo_List As List(Of CLS_gRetencionesInfo)
-                                    Dim gPagos_List As List(Of CLS_Pago)
+                                    Dim gPagos_List As List(Of Facturak.EntityObjects.Complementos.CLS_Pago)
                                     ' Taxes are chosen by "3.2" while the file was loaded by
                                     ' "3.3". A version that is neither reads taxes from the empty
                                     ' 3.3 object and reaches neither build branch below, so no
@@ -257,7 +257,7 @@ Namespace Forms
                                             ' gMaestraInfo.uuid.
                                             Dim original_uuid As String = gMaestraInfo.uuid
                                             For x = 0 To gPagos_List.Count - 1
-                                                Dim pago_list As New List(Of CLS_Pago)
+                                                Dim pago_list As New List(Of Facturak.EntityObjects.Complementos.CLS_Pago)
                                                 pago_list.Add(gPagos_List(x))
                                                 If x > 0 Then
                                                     gMaestraInfo.uuid = String.Format("{0}-{1}", original_uuid, x.ToString)

@@ -46,7 +46,7 @@ Partial Public Class BulkXmlImportForm
 
 #Region " Addenda NumOrden "
 
-    Public Shared Function GetAddendaNumOrden(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo, ByVal AddendaNumOrden As CLS_AddendaNumOrden_Info) As CLS_AddendaNumOrden_Info
+    Public Shared Function GetAddendaNumOrden(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo, ByVal AddendaNumOrden As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info) As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info
 
         Try
 

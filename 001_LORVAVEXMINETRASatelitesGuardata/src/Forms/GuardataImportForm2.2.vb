@@ -114,7 +114,7 @@ Partial Public Class GuardataImportForm2
                 ' -----------------------------------------------------------------------------------------------------------------------
                 ' para el numero de orden
                 ' -----------------------------------------------------------------------------------------------------------------------
-                Dim AddendanumOrden As New CLS_AddendaNumOrden_Info
+                Dim AddendanumOrden As New Core.EntityObjects.CLS_AddendaNumOrden_Info
                 ' 16/01/2020
                 ' para el complemento vales de despensa
                 ' -----------------------------------------------------------------------------------------------------------------------
@@ -507,7 +507,7 @@ Partial Public Class GuardataImportForm2
     ''' The order-number addenda and the food-voucher complement of the file of a row of the grid,
     ''' read from its XML as BulkXmlImportForm reads them from a document.
     ''' </summary>
-    Private Function GetAddendanumOrden(ByVal Row As DataRow, ByVal AddendaNumOrden As CLS_AddendaNumOrden_Info) As CLS_AddendaNumOrden_Info
+    Private Function GetAddendanumOrden(ByVal Row As DataRow, ByVal AddendaNumOrden As Core.EntityObjects.CLS_AddendaNumOrden_Info) As Core.EntityObjects.CLS_AddendaNumOrden_Info
         Return BulkXmlImportForm.GetAddendaNumOrden(DocumentOf(Row), AddendaNumOrden)
     End Function
 

@@ -46,13 +46,13 @@ Namespace DataLayer
         ''' transferred and withheld taxes, its payments with the documents they pay, its foreign-trade
         ''' data and (with the PACC licence's books) the order number of its addenda and its food
         ''' vouchers. The local numbers advance (IdMaestra, IdComprobante...). Returns an empty string,
-        ''' or the error's message.
+        ''' or the error's message. FullFileName, the file the callers read the document from, goes to no book.
         ''' </summary>
         Public Function BuildDataBooksG(MaestraInfo As CLS_gMaestraInfo, ComprobanteInfo As CLS_gComprobanteInfo,
                                         ImpuestosTrasladados As List(Of CLS_gTrasladosInfo), ImpuestosRetenidos As List(Of CLS_gRetencionesInfo),
                                         Pagos As List(Of CLS_Pago), ComercioExterior As List(Of CLS_ComercioExteriorInfo),
-                                        NumOrden As String, ValesDeDespensa As CLS_ValesDeDespensa_Info,
-                                        ValesDeDespensaDetalle As List(Of CLS_ValesDeDespensaDET_Info)) As String
+                                        FullFileName As String, AddendaNumOrden As EntityObjects.CLS_AddendaNumOrden_Info,
+                                        ValesDeDespensa As CLS_ValesDeDespensa_Info) As String
             Try
                 If MaestraInfo Is Nothing Then Throw New ArgumentNullException(NameOf(MaestraInfo))
                 Dim maestraId As Integer = IdMaestra
@@ -103,15 +103,15 @@ Namespace DataLayer
                     IdComercioExterior += 1
                 Next
 
-                If Not String.IsNullOrWhiteSpace(NumOrden) Then
-                    AddBookRow("AddendaNumOrden", IdAddendanumOrden, New With {.UUID = MaestraInfo.UUID, .NumOrden = NumOrden}, Nothing, Nothing)
+                If AddendaNumOrden IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(AddendaNumOrden.numOrden) Then
+                    AddBookRow("AddendaNumOrden", IdAddendanumOrden, New With {.UUID = MaestraInfo.UUID, .NumOrden = AddendaNumOrden.numOrden}, Nothing, Nothing)
                     IdAddendanumOrden += 1
                 End If
                 If ValesDeDespensa IsNot Nothing Then
                     Dim valesId As Integer = IdValesDeDespensa
                     AddBookRow("ValesDeDespensa", valesId, ValesDeDespensa, Nothing, Nothing)
                     Dim line As Integer = 0
-                    For Each vale As CLS_ValesDeDespensaDET_Info In If(ValesDeDespensaDetalle, New List(Of CLS_ValesDeDespensaDET_Info))
+                    For Each vale As CLS_ValesDeDespensaDET_Info In If(ValesDeDespensa.Detalle, New List(Of CLS_ValesDeDespensaDET_Info))
                         line += 1
                         AddBookRow("ValesDeDespensaDET", valesId, vale, Nothing, New Dictionary(Of String, Object) From {{Functions.LineNumberField, line}})
                     Next

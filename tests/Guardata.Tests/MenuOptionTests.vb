@@ -1,0 +1,62 @@
+Imports System.Reflection
+Imports LORVAVEX.EVRERA.Classes
+Imports LORVAVEX.MINETRA.Satelites.Guardata
+Imports LORVAVEX.MINETRA.Satelites.Guardata.Classes
+
+''' <summary>
+''' The options of Guardata.exe, as its start runs them from the command line
+''' (`Guardata.exe login password OPTION p1 p2...` → CLS_MenuOption with its ParameterList) and as the
+''' main window's ribbon handlers run them (RibbonMainForm.ExecuteOption), against the stand-in.
+''' </summary>
+Public Class MenuOptionTests
+    Implements IDisposable
+
+    Private ReadOnly StandIn As New SqlServerStandIn()
+
+    Public Sub New()
+        Dim Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = StandIn.Config()
+        Config.CONN_STRING_SIST = Config.EstuderConnectionString
+        Config.CONN_STRING_PASS = Config.PassConnectionString
+        Config.CONN_STRING_BOOK = Config.SystemConnectionString
+        LORVAVEX.EVRERA.GLOBAL.CONFIG = Config
+        LORVAVEX.EVRERA.GLOBAL.gUsuario = CLS_USUARIO.GetUsuaurioByLogin_("admin")
+    End Sub
+
+    Private Shared Sub Run(ByVal Key As String, ByVal ParamArray Parameters As String())
+        Dim MenuOption As New CLS_MenuOption(Key)
+        For Each Parameter As String In Parameters
+            MenuOption.ParameterList.Add(Parameter)
+        Next
+        MenuOption.PerformOption()
+    End Sub
+
+    <Fact>
+    Public Sub An_option_key_opens_its_window_whatever_its_case_and_spaces()
+        Using Closer As New DialogCloser()
+            Run(" gai ")
+            Assert.Contains("GeneralSettingsForm", Closer.Windows)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub An_unknown_option_tells_the_user_it_does_not_exist()
+        Using Closer As New DialogCloser()
+            Run("NOEXISTE")
+            Assert.Contains("Guardata.EXE Opción seleccionada no existe.", Closer.Texts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub The_main_windows_general_settings_button_opens_the_general_settings()
+        Using Window As New RibbonMainForm(), Closer As New DialogCloser()
+            Dim Handler As MethodInfo = GetType(RibbonMainForm).GetMethod("ConfiguracionGeneralBarButtonItem_ItemClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Handler.Invoke(Window, {Window, Nothing})
+            Assert.Contains("GeneralSettingsForm", Closer.Windows)
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        StandIn.Dispose()
+    End Sub
+
+End Class
