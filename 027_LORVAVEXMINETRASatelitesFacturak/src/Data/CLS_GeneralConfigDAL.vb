@@ -138,6 +138,11 @@ Namespace Data
                         .ValidarEstatusSAT = Row("ValidarEstatusSAT")
                     End If
 
+                    ' The TXT layout the Guardata program's import uses (its general settings window sets it).
+                    If Row.Table.Columns.Contains("LayoutToUse") AndAlso Not IsDBNull(Row("LayoutToUse")) Then
+                        .LayoutToUse = Row("LayoutToUse")
+                    End If
+
                 End With
 
                 Return oGeneralConfigInfo
@@ -246,6 +251,7 @@ Namespace Data
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("IDProyZalbeno", .IDProyZalbeno))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ExportNameFormat", .ExportNameFormat))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ValidarEstatusSAT", IIf(.ValidarEstatusSAT, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues("LayoutToUse", .LayoutToUse, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NumeroSinComillas))
 
                         Dim oMaestra As New CLS_MAESTRA With {
                             .ConnectionString = Me._ConnectionString
@@ -302,6 +308,7 @@ Namespace Data
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("IDProyZalbeno", .IDProyZalbeno))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ExportNameFormat", .ExportNameFormat))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ValidarEstatusSAT", IIf(.ValidarEstatusSAT, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues("LayoutToUse", .LayoutToUse, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NumeroSinComillas))
 
                         Dim oMaestra As New CLS_MAESTRA With {
                             .ConnectionString = Me._ConnectionString

@@ -49,10 +49,10 @@ Partial Public Class DiotReportForm
         "Devoluciones"
     }
     ''' <summary>
-    ''' Holds the Origen.Myr member name as text, not its number. Field initializers run before
+    ''' Holds the Origen.Guardata member name (the receipts of this program's database) as text, not its number. Field initializers run before
     ''' InitializeComponent in New, so this is already set while designer code runs.
     ''' </summary>
-    Private defaultOrigin As String = [Enum].GetName(GetType(CLS_DIOT_BAL.Origen), CLS_DIOT_BAL.Origen.Myr)
+    Private defaultOrigin As String = [Enum].GetName(GetType(CLS_DIOT_BAL.Origen), CLS_DIOT_BAL.Origen.Guardata)
 
     Public Sub New()
         InitializeComponent()
