@@ -39,6 +39,14 @@ Public Class MenuOptionTests
     End Sub
 
     <Fact>
+    Public Sub The_XML_import_option_opens_the_import_window_with_the_branch_given()
+        Using Closer As New DialogCloser()
+            Run("GAB", "SUC01")
+            Assert.Contains("GuardataImportForm2", Closer.Windows)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub An_unknown_option_tells_the_user_it_does_not_exist()
         Using Closer As New DialogCloser()
             Run("NOEXISTE")

@@ -85,7 +85,7 @@ Namespace BusinessLayer
         ''' <param name="conn"> is the satellite connection string</param>
         ''' <param name="FullFileNAme"> is the complete path to the file </param>
         ''' <param name="Transaction">is the transaction, (Null value if you dont need a transaction)</param>
-        Public Overridable Function Save(ByVal gMaestraInfo As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo, ByVal FullFileNAme As String, ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction, ByVal conn As String) As Integer
+        Public Overridable Function Save(ByVal gMaestraInfo As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo, Optional ByVal FullFileNAme As String = "", Optional ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction = Nothing, Optional ByVal conn As String = Nothing) As Integer
             If gMaestraInfo IsNot Nothing Then
 
                 ' An ID above zero means the row already exists: it is updated, no PDF is
@@ -159,7 +159,7 @@ Namespace BusinessLayer
         ''' <summary>
         ''' saves a gMaestra object
         ''' </summary>
-        Public Overridable Function Save(ByVal gMaestraInfo As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo, Optional ByVal FullFileNAme As String = "", Optional ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction = Nothing) As Integer
+        Public Overridable Function Save(ByVal gMaestraInfo As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo, ByVal FullFileNAme As String, ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction) As Integer
             ' This follows the same flow as the overload that takes conn, except that Insert and
             ' Update are called without a connection string, and the Insert result is taken as the
             ' id on both paths.
