@@ -13,6 +13,11 @@ Namespace Business
             End Set
         End Property
 
+        ''' <summary>Saves the tax on this object's connection (the Guardata program's imports set it).</summary>
+        Public Function Save(ByVal gRetencionesInfo As Entity.CLS_gRetencionesInfo) As Integer
+            Return Save(gRetencionesInfo, dq.ConnectionString)
+        End Function
+
     End Class
 
 End Namespace

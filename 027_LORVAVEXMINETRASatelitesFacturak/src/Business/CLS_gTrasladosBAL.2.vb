@@ -13,6 +13,11 @@ Namespace Business
             End Set
         End Property
 
+        ''' <summary>Saves the tax on this object's connection (the Guardata program's imports set it).</summary>
+        Public Function Save(ByVal gTrasladosInfo As Entity.CLS_gTrasladosInfo) As Integer
+            Return Save(gTrasladosInfo, dq.ConnectionString)
+        End Function
+
         ''' <summary>The first tax of the book that the filter (a WHERE condition of the caller) finds, on the connection given.</summary>
         Public Function GetEntityObjects(ByVal Filtro As String, ByVal conn As String) As Entity.CLS_gTrasladosInfo
             Dim TableName As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(CLS_gTrasladosDAL.m_BookName, conn)
