@@ -7,7 +7,7 @@ Namespace Business
         Public Const BookName As String = "gConf_Import_SP"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Procedimientos de importación", FieldNames)
+            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Procedimientos de importación")
         End Function
     End Class
 End Namespace

@@ -1,120 +1,95 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
-Imports LORVAVEX.EVRERA
 Imports LORVAVEX.EVRERA.DataAccess
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entities.Guardata
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 
 Namespace Business
 
     ''' <summary>
-    ''' Reads and writes of the settings books of the Guardata program (web service, multi-company, import
-    ''' procedures), which the first commit's windows call and for which it holds no data class: each record
-    ''' is a row of the book's table, its fields named by the entity's column names.
+    ''' The records of one of the Guardata program's settings books (web service, multi-company, import procedures),
+    ''' for which the first commit holds no data class: each a document of the book, its columns the entity's.
     ''' </summary>
-    Friend Module MOD_GuardataSettingsBooks
+    Friend Class CLS_GuardataSettingsBook(Of T As New)
+        Inherits CoreFoundation.Common.DataLayer.CLS_BookDAL(Of T)
 
-        Friend Function ConnectionString() As String
-            Return If([GLOBAL].CONFIG Is Nothing, Nothing, [GLOBAL].CONFIG.SystemConnectionString)
-        End Function
+        Private ReadOnly Name As String
 
-        ''' <summary>The live rows of the book (those not deleted, whose NUM_DOC is positive); an empty table when the book does not exist.</summary>
-        Friend Function ReadBook(ByVal BookName As String, Optional ByVal Condition As String = "", Optional ByVal Parameters As Hashtable = Nothing) As DataTable
-            Dim TableName As String = Functions.GetHeaderTableName(BookName, ConnectionString())
-            If String.IsNullOrEmpty(TableName) Then Return New DataTable(BookName)
-            Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE NUM_DOC > 0{1}", TableName, Condition), Parameters, ConnectionString(), 0)
-        End Function
+        Public Sub New(ByVal BookName As String)
+            Name = BookName
+        End Sub
 
-        ''' <summary>Inserts the record when Id is 0, else updates it; returns its Id.</summary>
-        Friend Function SaveRecord(ByVal BookName As String, ByVal Id As Integer, ByVal Values As List(Of CLS_FieldValues)) As Integer
+        Protected Overrides ReadOnly Property BookName As String
+            Get
+                Return Name
+            End Get
+        End Property
+
+        ''' <summary>Inserts the record when it has no number, else updates it; returns its number.</summary>
+        Public Function Save(ByVal Entity As T, ByVal Id As Integer) As Integer
             If Id > 0 Then
-                Functions.UpdateinBook(BookName, Values, Nothing, Id, ConnectionString())
+                UpdateRecord(Entity)
                 Return Id
             End If
-            Return Functions.InsertinBook(BookName, Values, Nothing, ConnectionString())
+            Return InsertRecord(Entity)
         End Function
 
-        ''' <summary>Marks the record deleted, as the books' data classes do (its number turned negative).</summary>
-        Friend Function DeleteRecord(ByVal BookName As String, ByVal Id As Integer) As Integer
-            If Id <= 0 Then Return 0
-            Return Functions.UpdateinBook(BookName, New List(Of CLS_FieldValues) From {New CLS_FieldValues("NUM_DOC", CStr(-Id), ModEnums.FieldType.NumeroSinComillas)}, Nothing, Id, ConnectionString())
+        ''' <summary>The book's rows with their number (NUM_DOC) that meet the condition on @Value.</summary>
+        Public Function Rows(ByVal Condition As String, ByVal Value As Object) As DataTable
+            Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM [{0}] WHERE {1}", Table(), Condition), New Hashtable From {{"@Value", Value}}, ConnectionString, 0)
         End Function
-
-        Friend Function Text(ByVal Row As DataRow, ByVal Column As String) As String
-            If Not Row.Table.Columns.Contains(Column) OrElse IsDBNull(Row(Column)) Then Return Nothing
-            Return CStr(Row(Column))
-        End Function
-
-        Friend Function Number(ByVal Row As DataRow, ByVal Column As String) As Integer
-            Dim Value As Integer
-            Integer.TryParse(Text(Row, Column), Value)
-            Return Value
-        End Function
-
-    End Module
+    End Class
 
     Partial Public Class CLS_gConfiguracionWS_BAL
 
+        Private ReadOnly dq As New CLS_GuardataSettingsBook(Of CLS_gConfiguracionWS_Info)(BookName)
+
         ''' <summary>The web service's settings: the book's first record, Nothing when it holds none.</summary>
-        Public Function GetEntityObject() As Entities.Guardata.CLS_gConfiguracionWS_Info
-            Dim Table As DataTable = ReadBook(BookName)
-            If Table.Rows.Count = 0 Then Return Nothing
-            Dim Row As DataRow = Table.Rows(0)
-            Return New Entities.Guardata.CLS_gConfiguracionWS_Info With {
-                .Id = Number(Row, "NUM_DOC"), .UserName = Text(Row, "UserName"), .Password = Text(Row, "Password"),
-                .URL = Text(Row, "URL"), .wsSing = Text(Row, "wsSing"), .wsOption = Text(Row, "wsOption")}
+        Public Function GetEntityObject() As CLS_gConfiguracionWS_Info
+            Return dq.GetAll().FirstOrDefault()
         End Function
 
-        Public Function Save(ByVal Info As Entities.Guardata.CLS_gConfiguracionWS_Info) As Integer
-            Return SaveRecord(BookName, Info.Id, New List(Of CLS_FieldValues) From {
-                New CLS_FieldValues("UserName", Info.UserName), New CLS_FieldValues("Password", Info.Password),
-                New CLS_FieldValues("URL", Info.URL), New CLS_FieldValues("wsSing", Info.wsSing), New CLS_FieldValues("wsOption", Info.wsOption)})
+        Public Function Save(ByVal Info As CLS_gConfiguracionWS_Info) As Integer
+            Return dq.Save(Info, Info.Id)
         End Function
 
     End Class
 
     Partial Public Class CLS_gConfigMultiempresa_BAL
 
+        Private ReadOnly dq As New CLS_GuardataSettingsBook(Of CLS_gConfigMultiempresa_Info)(BookName)
+
         ''' <summary>Every project linked to a company's folder.</summary>
-        Public Function GetAllEntityObject() As List(Of Entities.Guardata.CLS_gConfigMultiempresa_Info)
-            Return ReadBook(BookName).Rows.Cast(Of DataRow).Select(Function(Row) New Entities.Guardata.CLS_gConfigMultiempresa_Info With {
-                .Id = Number(Row, "NUM_DOC"), .IdProject = Number(Row, "IdProject"), .RFC = Text(Row, "RFC"),
-                .RazonSocial = Text(Row, "RazonSocial"), .Directory = Text(Row, Entities.Guardata.CLS_gConfigMultiempresa_Info.FieldName.Directory)}).ToList()
+        Public Function GetAllEntityObject() As List(Of CLS_gConfigMultiempresa_Info)
+            Return dq.GetAll()
         End Function
 
         ''' <summary>Deletes every link; the window writes the whole list again after it.</summary>
         Public Sub Delete()
-            For Each Info In GetAllEntityObject()
-                DeleteRecord(BookName, Info.Id)
+            For Each Info As CLS_gConfigMultiempresa_Info In dq.GetAll()
+                dq.DeleteRecord(Info.Id)
             Next
         End Sub
 
-        Public Function Save(ByVal Info As Entities.Guardata.CLS_gConfigMultiempresa_Info) As Integer
-            Return SaveRecord(BookName, Info.Id, New List(Of CLS_FieldValues) From {
-                New CLS_FieldValues("IdProject", CStr(Info.IdProject), ModEnums.FieldType.NumeroSinComillas), New CLS_FieldValues("RFC", Info.RFC),
-                New CLS_FieldValues("RazonSocial", Info.RazonSocial), New CLS_FieldValues(Entities.Guardata.CLS_gConfigMultiempresa_Info.FieldName.Directory, Info.Directory)})
+        Public Function Save(ByVal Info As CLS_gConfigMultiempresa_Info) As Integer
+            Return dq.Save(Info, Info.Id)
         End Function
 
     End Class
 
     Partial Public Class CLS_Conf_Import_SPBAL
 
-        ''' <summary>The fields of the book, as the FenreVik connections window reads them.</summary>
-        Friend Shared ReadOnly FieldNames As String() = {"SERVIDOR", "USR", "PASSWORD", "DATABASE", "SERVICE_NAME", "PUERTO", "PROTOCOLO",
-            "ORIGEN", "PAQUETE", "FUNCION", "PROCEDIMIENTO", "MultiEmpresa", "Id_Proyecto", "LicenciaM", "TipoAcccion", "TablaCancelaciones"}
+        Private ReadOnly dq As New CLS_GuardataSettingsBook(Of CLS_Conf_Import_SPInfo)(BookName)
 
-        ''' <summary>The saved connections of one kind (multi-company or not), with their NUM_DOC.</summary>
+        ''' <summary>The saved connections of one kind (multi-company or not), with their number (NUM_DOC).</summary>
         Public Function GetEntityObjectList(ByVal MultiEmpresa As Boolean) As DataTable
-            Return ReadBook(BookName, " AND MultiEmpresa = @MultiEmpresa", New Hashtable From {{"@MultiEmpresa", MultiEmpresa.ToString()}})
+            Return dq.Rows("[MultiEmpresa] = @Value", MultiEmpresa)
         End Function
 
-        Public Function Save(ByVal Info As Entity.CLS_Conf_Import_SPInfo) As Integer
-            Dim Values As Object() = {Info.Servidor, Info.USR, Info.Password, Info.DataBase, Info.Service_Name, Info.Puerto, Info.Protocolo,
-                Info.Origen, Info.Paquete, Info.Funcion, Info.Procedimiento, Info.MultiEmpresa.ToString(), CStr(Info.Id_Proyecto), Info.LicenciaM,
-                CStr(Info.TipoAcccion), Info.TablaCancelaciones}
-            Return SaveRecord(BookName, Info.Id, FieldNames.Select(Function(Name, i) New CLS_FieldValues(Name, Values(i))).ToList())
+        Public Function Save(ByVal Info As CLS_Conf_Import_SPInfo) As Integer
+            Return dq.Save(Info, Info.Id)
         End Function
 
         Public Function Delete(ByVal Id As Integer) As Integer
-            Return DeleteRecord(BookName, Id)
+            Return dq.DeleteRecord(Id)
         End Function
 
     End Class
