@@ -5,17 +5,12 @@ using System.Windows.Forms;
 using System.IO;
 using System.Text.RegularExpressions;
 using System.Xml;
-using LORVAVEX.MINETRA.DataAccess;
 using DevExpress.XtraGrid.Views.Grid;
-using LORVAVEX.MINETRA.Configurator.Core.EntityObjects;
-using LORVAVEX.MINETRA.Configurator.Core.BusinessLayer;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
-using LORVAVEX.MINETRA.MessageManager;
 using DevExpress.XtraGrid.Localization;
 using AuditaNET.Classes;
 using System.Collections.Generic;
-using AuditaNETCore.Classes;
 using System.Data.Sql;
 using System.Data.SqlClient;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
@@ -439,7 +434,7 @@ namespace AuditaNET.Forms
                 bEnableEvents = false;
                 try
                 {
-                    xANC290010 form = new xANC290010();
+                    Grupos.xANC290010 form = new Grupos.xANC290010();
                     form.CurrentSatellite = this.CurrentSatellite;
                     form.CurrentSettings = this.CurrentSettings;
                     form.ShowDialog();

@@ -161,4 +161,45 @@ namespace BlackListsNET.Core.Tests
             Assert.Equal(new object[] { 0, 0 }, none.ToArray());
         }
     }
+
+    /// <summary>
+    /// The installer (Menu\BlackListsNET\ComputeBlackListsNET) on a new project, after the project check that a new
+    /// installation runs first (it makes the built-in books, such as the process book iProcess, that the buttons need).
+    /// </summary>
+    public class InstallerTests
+    {
+        [Fact]
+        public void Install_AfterTheProjectCheck_LeavesTheVerificationAndVoucherButtons()
+        {
+            using (var server = new SqlServerStandIn())
+            {
+                try
+                {
+                    string address = "127.0.0.1," + server.Port;
+                    var project = new LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo { Id = 1, ProjectKey = "1", ConfigurationName = "Demo", EbookServer = address, EbookDatabase = "System", EbookUser = "sa", EbookPassword = "StandIn#1", PasswordServer = address, PasswordDatabase = "Pass", PasswordUser = "sa", PasswordPassword = "StandIn#1", EstuderServer = address, EstuderDatabase = "Estuder", EstuderUser = "sa", EstuderPassword = "StandIn#1" };
+                    Assert.True(new LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project().VerifyProjectDatabases(project));
+                    LORVAVEX.EVRERA.GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin");
+                    // AuditaNET's payments report, as that satellite's installer leaves it: the voucher buttons go on its subset.
+                    new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL().Save(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo { Name = "RPT_AUDASIENTOSCTAPAGOAUDITANET_LN", SQLStatement = "SELECT 1 AS ID" }, null);
+
+                    Assert.NotEqual(0, new CHKBlackListsNET().ExecuteAssemblyBookStructure());
+                    // Run again, as an update does: over the tables, procedures and settings the first run left.
+                    new CHKBlackListsNET().ExecuteAssemblyBookStructure();
+
+                    var processes = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button();
+                    int integrator = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL().GetOrCreateDefaultIntegrador().Id;
+                    var verification = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { IdConfiguracion = integrator, Prompt = "eBookLN" }).Single();
+                    Assert.NotEmpty(processes.DownloadIconImageFile(verification.Id));
+                    var vouchers = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { ProgramName = "RelacionB" }).OrderBy(b => b.Order).ToList();
+                    Assert.Equal(new[] { "VERXML", "DESCXML", "VERPDF", "DESCPDF" }, vouchers.Select(b => b.Prompt));
+                    Assert.All(vouchers, b => Assert.True(System.IO.File.Exists(b.IconPath)));
+                }
+                finally
+                {
+                    LORVAVEX.EVRERA.GLOBAL.CONFIG = null;
+                    LORVAVEX.EVRERA.GLOBAL.gUsuario = null;
+                }
+            }
+        }
+    }
 }

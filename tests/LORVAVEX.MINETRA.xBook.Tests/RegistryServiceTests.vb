@@ -1,10 +1,11 @@
 Imports System.Net
-Imports System.Threading.Tasks
+Imports System.ServiceModel.Configuration
+Imports System.Threading
 Imports LORVAVEX.MINETRA.xBook
 
 ''' <summary>
 ''' The civil-registry rule: the patient's identity number is looked up in the registry's citizen
-''' service (a local service here, at the address of the test configuration) and the sheet is filled.
+''' service (a local service here, on a free port) and the sheet is filled.
 ''' </summary>
 Public Class RegistryServiceTests
 
@@ -21,9 +22,19 @@ Public Class RegistryServiceTests
     Public Sub CitizenFoundFillsTheSheet()
         Dim Requests As New List(Of String)
         Using Listener As New HttpListener()
-            Listener.Prefixes.Add("http://127.0.0.1:18931/ConsultaCiudadano/")
+            ' The service takes a free port, and the client's endpoint in the test configuration is pointed at it.
+            Dim Probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            Probe.Start()
+            Dim Address As String = String.Format("http://127.0.0.1:{0}/ConsultaCiudadano", CType(Probe.LocalEndpoint, IPEndPoint).Port)
+            Probe.Stop()
+            Listener.Prefixes.Add(Address & "/")
             Listener.Start()
-            Dim Service As Task = Task.Run(Sub()
+            Dim Client As ClientSection = CType(Global.System.Configuration.ConfigurationManager.GetSection("system.serviceModel/client"), ClientSection)
+            Client.Endpoints.Cast(Of ChannelEndpointElement)().Single().Address = New Uri(Address)
+            ' Mono's thread pool adds no thread while the machine is busy, and the service's and the client's I/O
+            ' each wait on one (the call timed out under load): the service answers on a thread of its own.
+            ThreadPool.SetMinThreads(16, 16)
+            Dim Service As New Thread(Sub()
                                                For Each Code As String In {"000", "001"}
                                                    Dim Context As HttpListenerContext = Listener.GetContext()
                                                    Using Reader As New StreamReader(Context.Request.InputStream)
@@ -34,14 +45,15 @@ Public Class RegistryServiceTests
                                                    Context.Response.OutputStream.Write(Body, 0, Body.Length)
                                                    Context.Response.Close()
                                                Next
-                                           End Sub)
+                                           End Sub) With {.IsBackground = True}
+            Service.Start()
             Dim Patient As New Record(), Unknown As New Record()
             Patient.SetValue("txtIDAsegurado", " 1712345678 ")
 
             Using Closer As New DialogCloser()
                 Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Patient}, Nothing, "1078674785"))
                 Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Unknown}, Nothing, "1078674785"))
-                Assert.True(Service.Wait(10000))
+                Service.Join()
 
                 Assert.Contains(">1712345678</NUI>", Requests(0))
                 Assert.Equal("PEREZ ANA", Patient.Values("txtNombres"))

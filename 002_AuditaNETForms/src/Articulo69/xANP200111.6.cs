@@ -17,22 +17,11 @@ using DevExpress.XtraSplashScreen;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.CFDI33.XML;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccess;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccess.ADMINISTRATIVE;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataAccess;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataAccess.Files;
 using LORVAVEX.MINETRA.Satelites.Guardata.Forms;
-using LORVAVEX.MINETRA.Satelites.Guardata.Forms.ADMINISTRATIVA;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.MINETRA.Client;
-using LORVAVEX.EVRERA.MINETRA.Forms;
-using LORVAVEX.EVRERA.MINETRA.Forms.CONTROL;
-using LORVAVEX.EVRERA.MINETRA.Forms.NOMINA;
-using LORVAVEX.EVRERA.MINETRA.Translate;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -272,7 +261,7 @@ namespace AuditaNET.Forms.Articulo69
 
                         // The status change goes to the table of the article currently shown; both
                         // BAL objects exist, but only one is used.
-                        if (CurrentArticle == ArticleType.Art_69)
+                        if (CurrentArticle == ArticleType.Articulo69)
                             BAL69.CambiarEstatusInvestigacion(Ids, Estatus);
                         else
                             BAL69B.CambiarEstatusInvestigacion(Ids, Estatus);
@@ -280,7 +269,7 @@ namespace AuditaNET.Forms.Articulo69
 
                         // History is written from the rows read back after the update, so each
                         // entry records the status as stored.
-                        foreach (DataRow item in (CurrentArticle == ArticleType.Art_69 ? BAL69.GetListaRFCById(Ids) : BAL69B.GetListaRFCById(Ids)).Rows)
+                        foreach (DataRow item in (CurrentArticle == ArticleType.Articulo69 ? BAL69.GetListaRFCById(Ids) : BAL69B.GetListaRFCById(Ids)).Rows)
                         {
                             Info.RFC = item["RFC"].ToString();
                             Info.Estatus = item["EstatusInvestigacion"].ToString();
@@ -349,7 +338,7 @@ namespace AuditaNET.Forms.Articulo69
                         CLS_Articulo69B_BAL BAL69B = new CLS_Articulo69B_BAL();
 
 
-                        if (CurrentArticle == ArticleType.Art_69)
+                        if (CurrentArticle == ArticleType.Articulo69)
                             BAL69.CambiarEstatusInvestigacion(Ids, Estatus);
                         else
                             BAL69B.CambiarEstatusInvestigacion(Ids, Estatus);
@@ -357,9 +346,9 @@ namespace AuditaNET.Forms.Articulo69
 
                         //Obtenemos los 69 nuevamente
                         if (dtBOLETINADOS != null && dtBOLETINADOS.Rows.Count > 0)
-                            dtFACTURAS = BAL69.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Art_69 ? 0 : 1, comboBoxEditorigenindividual.SelectedIndex, false);
+                            dtFACTURAS = BAL69.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Articulo69 ? 0 : 1, comboBoxEditorigenindividual.SelectedIndex, false);
 
-                        dtRFCsInternos = CurrentArticle == ArticleType.Art_69 ? BAL69.GetListaRFC(RFC) : BAL69B.GetListaRFC(RFC);
+                        dtRFCsInternos = CurrentArticle == ArticleType.Articulo69 ? BAL69.GetListaRFC(RFC) : BAL69B.GetListaRFC(RFC);
 
 
                         if (ValidarDatatable)
@@ -453,7 +442,7 @@ namespace AuditaNET.Forms.Articulo69
             };
             // Only one field list is sent; Art_69 returns after its loop, every other article uses
             // the 69-B list.
-            if (this.CurrentArticle == ArticleType.Art_69)
+            if (this.CurrentArticle == ArticleType.Articulo69)
             {
                 foreach (string text in camposArticulos69)
                 {
@@ -595,7 +584,7 @@ namespace AuditaNET.Forms.Articulo69
                     if (dtBOLETINADOS != null)
                     {
                         if (dtBOLETINADOS.Rows.Count > 0)
-                            dtFACTURAS = BAL.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Art_69 ? 0 : 1, comboBoxEditOrigen.SelectedIndex, false);
+                            dtFACTURAS = BAL.GetRelatedInvoicesCallBack(CurrentArticle == ArticleType.Articulo69 ? 0 : 1, comboBoxEditOrigen.SelectedIndex, false);
 
 
                     }
@@ -671,16 +660,6 @@ namespace AuditaNET.Forms.Articulo69
             return "'" + (value ?? string.Empty).Replace("'", "''") + "'";
         }
 
-        public enum ArticleType
-        {
-            Art_69,
-            Art_69_B
-        }
 
-        public enum VerRelacionType
-        {
-            Yes,
-            No
-        }
     }
 }

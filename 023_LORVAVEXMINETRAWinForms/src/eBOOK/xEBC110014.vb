@@ -18,6 +18,9 @@ Namespace eBOOK
 
         Public Property DocumentNumber As Integer
 
+        ''' <summary>Link to the book's documentation that the program hands on (its argument "b").</summary>
+        Public Property UrlDocumentation As String
+
         ''' <summary>
         ''' The book engine's button that deletes the document shown; this window lists documents
         ''' read-only and deletes none.
