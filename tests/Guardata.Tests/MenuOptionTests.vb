@@ -64,6 +64,8 @@ Public Class MenuOptionTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
+        LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
         StandIn.Dispose()
     End Sub
 

@@ -1,0 +1,44 @@
+''' <summary>
+''' Guardata.exe &lt;login&gt; &lt;password&gt; CHKAUTO, as the satellite installer of its host starts it: Guardata's
+''' installer (CLS_Guardata's book structure) runs on the project and tells the host its progress or its error.
+''' </summary>
+Public Class ProgramTests
+
+    Private Shared ReadOnly Program As String = GetType(LORVAVEX.MINETRA.Satelites.Guardata.Classes.CLS_MenuOption).Assembly.Location
+
+    Private Shared Function BookCount(ByVal StandIn As SqlServerStandIn) As Integer
+        Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")), Count As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM CONF_BLOQ", Connection)
+            Connection.Open()
+            Return CInt(Count.ExecuteScalar())
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub CHKAUTO_installs_Guardatas_books_once_and_reports_its_progress()
+        Using StandIn As New SqlServerStandIn()
+            CheckProject(StandIn)
+            WriteConfig(StandIn, Program)
+            Dim Before As Integer = BookCount(StandIn)
+            Dim First As String = RunChkAuto(Program)
+            Assert.DoesNotContain("[ERROR]", First)
+            Assert.Contains("[PROGRESS]", First)
+            Dim Books As Integer = BookCount(StandIn)
+            Assert.True(Books > Before)
+            Assert.DoesNotContain("[ERROR]", RunChkAuto(Program))
+            Assert.Equal(Books, BookCount(StandIn))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CHKAUTO_tells_its_host_the_error_of_a_project_without_the_book_catalogue()
+        Using StandIn As New SqlServerStandIn()
+            WriteConfig(StandIn, Program)
+            Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")), Drop As New Data.SqlClient.SqlCommand("DROP TABLE CONF_BLOQ", Connection)
+                Connection.Open()
+                Drop.ExecuteNonQuery()
+            End Using
+            Assert.StartsWith("[ERROR]:", RunChkAuto(Program))
+        End Using
+    End Sub
+
+End Class
