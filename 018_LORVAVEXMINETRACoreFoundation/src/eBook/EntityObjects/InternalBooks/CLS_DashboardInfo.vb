@@ -36,6 +36,8 @@ Public Class CLS_DashboardInfo
         DashboardsInternos = 2
         ''' <summary>Guardata's name of the data dashboards a module creates: a module's.</summary>
         Datos = DashboardsDeLosModulos
+        ''' <summary>A dashboard whose layout is an XML document.</summary>
+        XML = 3
     End Enum
 
 End Class
