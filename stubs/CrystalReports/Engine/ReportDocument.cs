@@ -21,8 +21,6 @@ namespace CrystalDecisions.CrystalReports.Engine
 
         public DataDefinition DataDefinition { get; } = new DataDefinition();
 
-        public void Load(string filename) { Load(filename, OpenReportMethod.OpenReportByDefault); }
-
         public void Load(string filename, OpenReportMethod openMethod)
         {
             if (!File.Exists(filename))
