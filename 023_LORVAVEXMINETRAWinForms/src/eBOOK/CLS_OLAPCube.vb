@@ -14,7 +14,7 @@ Namespace eBook
 
         ''' <summary>Shows the cube OlapCubeId, asking the answers to its report's questions.</summary>
         Public Sub PerformOlapCube()
-            Dim Cube As CLS_OLAPCubeInfo = New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_OLAPCube().GetEntityObject(OlapCubeId)
+            Dim Cube As CLS_OLAPCubeInfo = New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_OLAPCube().GetById(OlapCubeId)
             If Cube Is Nothing Then Throw New Exception(String.Format("No existe el cubo {0}.", OlapCubeId))
             Dim Reports As New CLS_ReportBAL()
             Dim Report As CLS_ReportInfo = Reports.GetReport(Cube.ReportSourceId)

@@ -2,31 +2,38 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 
 Namespace eBook.BusinessLayer.InternalBooks
     ''' <summary>
-    ''' The OLAP data cubes: a name, the report whose rows they cross and the layout of their fields (book
-    ''' eOLAPCubeField_Sist). The first commit lacks this class; written from the satellites' callers.
+    ''' The data cubes (internal book eOLAPCube_Sist, beside the cubes' fields eOLAPCubeField_Sist):
+    ''' their records, and the id of a cube by its name, as the menu options of kind OLAPCUBE take it.
     ''' </summary>
     Public Class CLS_OLAPCube
+        Inherits Common.DataLayer.CLS_BookDAL(Of CLS_OLAPCubeInfo)
+
         Public Const m_BookName As String = "eOLAPCube_Sist"
 
-        Private ReadOnly dq As New eBOOK.DataLayer.InternalBooks.CLS_OLAPCube
+        Protected Overrides ReadOnly Property BookName As String
+            Get
+                Return m_BookName
+            End Get
+        End Property
 
-        Public Function GetEntityObject(ByVal Id As Integer) As CLS_OLAPCubeInfo
-            Return dq.GetById(Id)
+        ''' <summary>The cubes whose set fields match the filter's (its name, for the satellites).</summary>
+        Public Function FindBy(ByVal Filter As CLS_OLAPCubeInfo) As List(Of CLS_OLAPCubeInfo)
+            Return Search(Filter)
         End Function
 
-        ''' <summary>The cubes whose set properties (e.g. the name) match those of the filter.</summary>
-        Public Function FindBy(ByVal Cube As CLS_OLAPCubeInfo) As List(Of CLS_OLAPCubeInfo)
-            Return dq.Search(Cube)
-        End Function
-
-        ''' <summary>Inserts the cube when it has no Id, else updates it; returns its Id.</summary>
+        ''' <summary>Stores a new cube (Id 0) or writes over the stored one; returns its id.</summary>
         Public Function Save(ByVal Cube As CLS_OLAPCubeInfo) As Integer
             If Cube.Id > 0 Then
-                dq.UpdateRecord(Cube)
+                UpdateRecord(Cube)
                 Return Cube.Id
             End If
-            Cube.Id = dq.InsertRecord(Cube)
-            Return Cube.Id
+            Return InsertRecord(Cube)
+        End Function
+
+        ''' <summary>The cube's id, or 0 when no cube has that name.</summary>
+        Public Function GetId(ByVal Name As String) As Integer
+            Dim Found As List(Of CLS_OLAPCubeInfo) = Search(New CLS_OLAPCubeInfo With {.Name = Name})
+            Return If(Found.Count > 0, Found(0).Id, 0)
         End Function
     End Class
 End Namespace
