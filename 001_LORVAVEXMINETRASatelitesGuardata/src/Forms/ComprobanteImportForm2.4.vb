@@ -24,8 +24,8 @@ Partial Public Class ComprobanteImportForm2
 
         Dim BAL As New BusinessLayer.CLS_gMaestraBAL With {.ConnectionString = CONFIG.SystemConnectionString}
         Dim gComprobanteBAL As New BusinessLayer.CLS_gComprobanteBAL With {.ConnectionString = CONFIG.SystemConnectionString}
-        Dim gTrasladosBAL As New BusinessLayer.CLS_gTrasladosBAL With {.ConnectionString = CONFIG.SystemConnectionString}
-        Dim gRetencionesBAL As New BusinessLayer.CLS_gRetencionesBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim gTrasladosBAL As New CLS_gTrasladosBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+        Dim gRetencionesBAL As New CLS_gRetencionesBAL With {.ConnectionString = CONFIG.SystemConnectionString}
         Dim IoXMLBAL As New BusinessLayer.CLS_IoXMLBAL With {.ConnectionString = CONFIG.SystemConnectionString}
 
         Try
@@ -52,7 +52,7 @@ Partial Public Class ComprobanteImportForm2
                         ' so that it goes through the Catch and the error folder.
                         If gMaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
 
-                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+                        Dim ReciboBAL = New CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                         ' The receipt is saved first so that ClaveNomina is on the master object
                         ' before it is saved. TipoNomina reads the first concept, so a payroll
                         ' file with no concepts fails into the Catch.
@@ -111,7 +111,7 @@ Partial Public Class ComprobanteImportForm2
                         ' The discount and the ISH tax have to be set before BAL.save, because the
                         ' master record is written only once.
                         gMaestraInfo.Descuento = GetDescuento32(Comprobante)
-                        Dim ReciboBAL = New BusinessLayer.CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+                        Dim ReciboBAL = New CLS_ReciboBAL With {.ConnectionString = CONFIG.SystemConnectionString}
 
 
                         IoXMLBAL.SetImpuestoISH(gMaestraInfo, Comprobante)
@@ -177,7 +177,7 @@ Partial Public Class ComprobanteImportForm2
                             If ComplementoComercioExterior IsNot Nothing Then
                                 If ComplementoComercioExterior.Count > 0 Then
                                     'Guardar tambien en gMaestra el de comercio exterior
-                                    Dim ComercioExteriorBAL = New BusinessLayer.CLS_gComercioExteriorBAL With {.ConnectionString = CONFIG.SystemConnectionString}
+                                    Dim ComercioExteriorBAL = New CLS_gComercioExteriorBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                                     ' The order matters. The goods need the saved
                                     ' ComercioExteriorId, and their descriptions need each
                                     ' MercanciaId.
