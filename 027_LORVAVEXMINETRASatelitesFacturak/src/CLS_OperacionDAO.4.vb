@@ -194,7 +194,7 @@ Partial Public Class CLS_OperacionDAO
 
                             'INSERTA SOLO SI NO EXISTE EL REGISTRO
                             If complementoCCEId <= 0 Then
-                                CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_DescripcionEspecificaBAL.BookName, data, Nothing)
+                                CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(DataLayer.Complementos.CLS_ComercioExteriorDAO.BookName3, data, Nothing)
                             End If
                         End If
                     End If

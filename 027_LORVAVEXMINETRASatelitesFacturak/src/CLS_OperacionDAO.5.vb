@@ -103,7 +103,7 @@ Partial Public Class CLS_OperacionDAO
                 Dim intMerc As Integer = CInt(gb.HeaderTable.Select("Master_Id = " & intComercio)(sec).Item("Id"))
                 For Each oCCEDescEspMerc As CLS_DescripcionEspecifica In oCCEMerc.DescripcionesEspecificas
                     ' Description Ids are never read back, so no position counter is needed here.
-                    gb = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(CLS_DescripcionEspecificaBAL.BookName, String.Format("Master_Id = {0}", intMerc))
+                    gb = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(DataLayer.Complementos.CLS_ComercioExteriorDAO.BookName3, String.Format("Master_Id = {0}", intMerc))
                     drBookDataset = gb.HeaderTable.NewRow
                     drBookDataset("Master_Id") = intMerc 'Req
                     drBookDataset("Marca") = oCCEDescEspMerc.Marca

@@ -83,7 +83,7 @@ Namespace DataLayer.Interfaces
                         If IsDBNull(.Item("sSerie")) OrElse .Item("sSerie").ToString.Trim = String.Empty Then
 
                             If bookcfd.ChkifBookExists(CLS_SerieDAO.BookName) = True Then
-                                Dim serieBAL As New CLS_SerieBAL
+                                Dim serieBAL As New BusinessLayer.CLS_SerieBAL
                                 Dim tbSerie As DataTable = serieBAL.GetSeriesTable
 
                                 If tbSerie IsNot Nothing Then
@@ -158,7 +158,7 @@ Namespace DataLayer.Interfaces
                         ' When the branch book exists, an unknown branch id stops the whole row
                         ' with an exception instead of leaving the address empty.
                         If bookcfd.ChkifBookExists(CLS_SucursalDAO.BookName) = True Then
-                            Dim sucursalbal As New CLS_SucursalBAL
+                            Dim sucursalbal As New BusinessLayer.CLS_SucursalBAL
                             sucursalbal.ConnectionString = FacturakConnectionString
                             ' If FacturakConnectionString is Nothing, the class's own
                             ' ConnectionString is used instead.
@@ -454,7 +454,7 @@ Namespace DataLayer.Interfaces
                         genericinterfaseinfo.Observaciones25 = .Item("sEmbCodigoPostalDestinatario").ToString.Trim 'Código postal del destinatario desgrosado
 
                         ''Tipo de cliente de pago código
-                        If gGeneralConfig.TipoPagoClientes = CLS_GeneralConfigInfo.eTipoClientePago.Precodificados Then
+                        If gGeneralConfig.TipoPagoClientes = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eTipoClientePago.Precodificados Then
                             genericinterfaseinfo.ExtraNumerico1 = CDec(IIf(Not IsDBNull(.Item("nExtraNum11")), .Item("nExtraNum11"), 0)) 'No. Documento mercantil
                             genericinterfaseinfo.TotalGravado0 = CDec(IIf(Not IsDBNull(.Item("nTotalGrav0")), .Item("nTotalGrav0"), 0)) 'Total de gravados a 0%
                             ' A DBNull dePar would give 0 here, which would zero out both

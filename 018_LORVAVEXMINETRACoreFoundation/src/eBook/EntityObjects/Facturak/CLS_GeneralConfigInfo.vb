@@ -112,6 +112,7 @@ Namespace eBook.EntityObjects.Facturak
             NoAplica = 3
             PagoNormal = 4
             SinPagos = 5
+            Precodificados = 6
         End Enum
 
         Public Enum eImportProcessPrefacturas
