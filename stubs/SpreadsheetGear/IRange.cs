@@ -11,6 +11,12 @@ namespace SpreadsheetGear
         object Value { get; set; }
         /// <summary>Writes the column names in the first row and the rows below, from the range's top-left cell.</summary>
         void CopyFromDataTable(DataTable dataTable, Data.SetDataFlags flags);
+        /// <summary>The font of the range's cells (its boldness is written with the sheet).</summary>
+        IFont Font { get; }
+        /// <summary>The whole columns the range spans.</summary>
+        IRange EntireColumn { get; }
+        /// <summary>The number format of the range's cells, written with the sheet.</summary>
+        string NumberFormat { get; set; }
         /// <summary>Marks the columns of the range to be sized to their content when saved.</summary>
         void AutoFit();
     }

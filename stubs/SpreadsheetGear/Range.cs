@@ -48,6 +48,24 @@ namespace SpreadsheetGear
                 }
         }
 
+        private (int, int, int, int) Key => (top, left, bottom, right);
+
+        public IFont Font => new Font(this);
+
+        public IRange EntireColumn => new Range(sheet, 1, left, 1048576, right);
+
+        public string NumberFormat
+        {
+            get => sheet.Formats.TryGetValue(Key, out var format) ? format : "General";
+            set => sheet.Formats[Key] = value;
+        }
+
+        internal bool Bold
+        {
+            get => sheet.Bold.Contains(Key);
+            set { if (value) sheet.Bold.Add(Key); else sheet.Bold.Remove(Key); }
+        }
+
         public void AutoFit()
         {
             for (int c = left; c <= right; c++) sheet.AutoFitColumns.Add(c);

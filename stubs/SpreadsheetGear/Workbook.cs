@@ -38,6 +38,10 @@ namespace SpreadsheetGear
                     var target = book.Worksheets.Add(sheet.Name);
                     foreach (var cell in sheet.Values)
                         target.Cell(cell.Key.Row, cell.Key.Column).Value = XLCellValue.FromObject(cell.Value);
+                    foreach (var range in sheet.Bold)
+                        target.Range(range.Item1, range.Item2, range.Item3, range.Item4).Style.Font.Bold = true;
+                    foreach (var format in sheet.Formats)
+                        target.Range(format.Key.Item1, format.Key.Item2, format.Key.Item3, format.Key.Item4).Style.NumberFormat.Format = format.Value;
                     foreach (var column in sheet.AutoFitColumns)
                         target.Column(column).AdjustToContents();
                 }

@@ -8,6 +8,9 @@ namespace SpreadsheetGear
     {
         internal readonly Dictionary<(int Row, int Column), object> Values = new Dictionary<(int Row, int Column), object>();
         internal readonly HashSet<int> AutoFitColumns = new HashSet<int>();
+        /// <summary>The ranges (top, left, bottom, right) written bold, and the number formats of ranges.</summary>
+        internal readonly HashSet<(int, int, int, int)> Bold = new HashSet<(int, int, int, int)>();
+        internal readonly Dictionary<(int, int, int, int), string> Formats = new Dictionary<(int, int, int, int), string>();
 
         public string Name { get; set; }
 
