@@ -144,9 +144,9 @@ Namespace DataLayer.Interfaces
         End Function
         Public Function VerifyInterfaseFields() As Boolean
             Try
-                Dim EBDCI As CLS_DatabaseConnectionInfo = New CLS_DatabaseConnection().GetEntityObject("MINETRA3_DB", CLS_Files.cEstuderPath)
+                Dim EBDCI As CLS_DatabaseConnectionInfo = New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_DatabaseConnection().GetEntityObject("MINETRA3_DB", CLS_Files.cEstuderPath)
                 If Not EBDCI Is Nothing AndAlso EBDCI.Id > 0 AndAlso EBDCI.DatabaseType = CLS_DatabaseConnectionInfo.eDatabaseType.SQLServer Then
-                    Dim ConnectionString As String = CLS_DatabaseConnection.GetConnectionString(EBDCI)
+                    Dim ConnectionString As String = New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_DatabaseConnection().GetConnectionString(EBDCI)
                     If Not SqlHelper.VerifyDatabaseConnection(ConnectionString) Then
                         Exit Try
                     End If

@@ -26,10 +26,11 @@ Public Class CLS_DatabaseConnectionInfo
     End Class
 
     ''' <summary>
-    ''' SQL is the only member and its value is 0, so DatabaseType is SQL on every new instance.
+    ''' SQL (also named SQLServer) is the only kind and its value is 0, so DatabaseType is SQL on every new instance.
     ''' </summary>
     Public Enum eDatabaseType
         SQL
+        SQLServer = SQL
     End Enum
 
 End Class
