@@ -322,6 +322,23 @@ Public Class CLS_BitacoraMultimepresa_DAL
             Throw New Exception(String.Format("Error al cargar la consulta de la unidad   {0}", ex.Message))
         End Try
     End Sub
+    ''' <summary>
+    ''' Sets the import status (ValueUpdate) of the log's detail rows whose ColumnKey column holds one
+    ''' of the values listed (separated by commas, quoted or not).
+    ''' </summary>
+    Public Sub UpdateStatuImport(ByVal List As String, ByVal ColumnKey As String, ByVal ValueUpdate As String)
+        Dim Values As String() = If(List, String.Empty).Split(","c).Select(Function(v) v.Trim().Trim("'"c)).Where(Function(v) v.Length > 0).ToArray()
+        If Values.Length = 0 Then Exit Sub
+        Using Connection As New SqlClient.SqlConnection(ConnectionString), Command As New SqlClient.SqlCommand(String.Format("UPDATE [{0}] SET [status] = @Status WHERE [{1}] IN ({2})", DetailTableName, ColumnKey,
+                                                                String.Join(", ", Values.Select(Function(v, i) "@v" & i.ToString()))), Connection)
+            Command.Parameters.AddWithValue("@Status", ValueUpdate)
+            For i As Integer = 0 To Values.Length - 1
+                Command.Parameters.AddWithValue("@v" & i.ToString(), Values(i))
+            Next
+            Connection.Open()
+            Command.ExecuteNonQuery()
+        End Using
+    End Sub
 End Class ' Clase de Datos para Consultas de Bitacora
 
 End Namespace ' Fin Namespace Multiempresa

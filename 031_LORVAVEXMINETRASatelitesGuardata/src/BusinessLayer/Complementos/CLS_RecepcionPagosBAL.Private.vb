@@ -155,10 +155,10 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     ' Math.Round uses round-half-to-even by default, so an exact midpoint such as
                     ' 0.125 becomes 0.12, not 0.13.
-                    doc.ImpSaldoAnt = Math.Round(doc1.ImpSaldoAnt, 2)
-                    doc.ImpPagado = Math.Round(doc1.ImpPagado, 2)
+                    doc.ImpSaldoAnt = Math.Round(CDec(doc1.ImpSaldoAnt), 2)
+                    doc.ImpPagado = Math.Round(CDec(doc1.ImpPagado), 2)
 
-                    doc.ImpSaldoInsoluto = Math.Round(doc1.ImpSaldoInsoluto, 2)
+                    doc.ImpSaldoInsoluto = Math.Round(CDec(doc1.ImpSaldoInsoluto), 2)
 
                     pag.Documentos.Add(doc)
                 Next
