@@ -271,7 +271,7 @@ Namespace DataLayer.Interfaces
                 If gGeneralConfig Is Nothing Then
                     Dim oGeneralConfigDA As New CLS_GeneralConfigDAO
                     oGeneralConfigDA.ConnectionString = Me.ConnectionString
-                    Dim oConfig = oGeneralConfigDA.GetGeneralConfiguracion
+                    Dim oConfig = oGeneralConfigDA.GetEntityObject()
                     MOD_General.gGeneralConfig = oConfig
                 End If
 
