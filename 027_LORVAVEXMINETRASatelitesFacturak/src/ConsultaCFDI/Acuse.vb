@@ -4,5 +4,10 @@ Namespace ConsultaCFDI
     ''' </summary>
     <System.Runtime.Serialization.DataContractAttribute(Name:="Acuse", [Namespace]:="http://schemas.datacontract.org/2004/07/Sat.Cfdi.Negocio.ConsultaCfdi.Servicio")>
     Public Class Acuse
+
+        ''' <summary>The CFDI's status ("Vigente", "Cancelado", ...).</summary>
+        <System.Runtime.Serialization.DataMemberAttribute()>
+        Public Property Estado As String
+
     End Class
 End Namespace
