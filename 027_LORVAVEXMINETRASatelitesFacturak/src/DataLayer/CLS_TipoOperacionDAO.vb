@@ -110,7 +110,7 @@ Namespace DataLayer
 
                     ' Runs whether or not the column was found above. FieldIndex fixes the
                     ' position: Descripcion is 0 and Tipo_CFD is 1.
-                    MOD_Funciones.CheckFieldinTemplate(FieldIndex, MOD_Funciones.FieldType.Texto, FieldName, TotalRecords, msgCreated, 50)
+                    MOD_Funciones.CheckFieldinTemplate(FieldIndex, Facturak.FieldType.Texto, FieldName, TotalRecords, msgCreated, 50)
                     FieldIndex += 1
 
                     FieldName = "Tipo_CFD"
@@ -124,7 +124,7 @@ Namespace DataLayer
 
                     End If
 
-                    MOD_Funciones.CheckFieldinTemplate(FieldIndex, MOD_Funciones.FieldType.Numero, FieldName, TotalRecords, msgCreated, 0)
+                    MOD_Funciones.CheckFieldinTemplate(FieldIndex, Facturak.FieldType.Numero, FieldName, TotalRecords, msgCreated, 0)
 
                     If AlterTableScript.Trim() <> String.Empty Then
 
