@@ -13,5 +13,14 @@ Namespace Business
         Private Const Banco As String = "Banco"
         Private Const CFDI_ConceptoBancarioNODE As String = "ConceptoBancario"
 
+        ''' <summary>The CFDI's discount (0 when it states none).</summary>
+        Private Shared Function getDescuento(ByVal Comprobante As EntityObjects.cfdv3_3.Comprobante) As Decimal
+            Return If(Comprobante.DescuentoSpecified, Comprobante.Descuento, 0D)
+        End Function
+
+        Private Shared Function getDescuento(ByVal Comprobante As EntityObjects.cfdv3_2.Comprobante) As Decimal
+            Return If(Comprobante.descuentoSpecified, Comprobante.descuento, 0D)
+        End Function
+
     End Class
 End Namespace
