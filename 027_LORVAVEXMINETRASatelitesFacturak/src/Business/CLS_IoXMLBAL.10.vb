@@ -56,7 +56,7 @@ Namespace Business
             Dim ctlAuxClienteBook, ctlAuxProveedorBook, ctlAuxProductoBook, ctlAuxServiciosBook, ctlAuxTrabajadorBook, ctlAuxProveedorProdServBook As eBook.BusinessLayer.CLS_BookDataset
 
             ' Error table that GetXmlFileInfo fills for each file it cannot read.
-            Dim dtError As DataTable = BuildErrorTable()
+            Dim dtError As DataTable = GetCFDValidateDT()
 
             Dim BitacoraMultiempresa As New Entities.Guardata.Multiempresa.CLS_BitacoraMultiempresa_Info
 
