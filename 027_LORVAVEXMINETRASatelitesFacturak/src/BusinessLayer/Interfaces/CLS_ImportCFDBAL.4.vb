@@ -209,6 +209,11 @@ Partial Public Class CLS_ImportCFDBAL
 
 #Region "OBTENER CERTIFICADO DE BASE64"
 
+    ''' <summary>The issuer's certificate (Base64) by its number, as the SAT publishes it.</summary>
+    Private Function GetSelloDigital(ByVal noCertificado As String) As String
+        Return ObtenerCertificadoBase64(noCertificado)
+    End Function
+
     Private Function ObtenerCertificadoBase64(ByVal noCertificado As String) As String
 
         Try
