@@ -366,9 +366,9 @@ Namespace BusinessLayer.Interfaces
                 End Using
 
 
-                ' The transform output is read back, passed through c, and written over the same
+                ' The transform output is read back, cut into lines by FormatLines, and written over the same
                 ' temp file. Afterwards TFDPATH holds exactly the returned string, in UTF-8.
-                Dim orgstr As String = Me.c(ReadTextFile(TFDPATH, Nothing))
+                Dim orgstr As String = FormatLines(ReadTextFile(TFDPATH, Nothing))
 
                 LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(TFDPATH, New Text.UTF8Encoding().GetBytes(orgstr))
 
