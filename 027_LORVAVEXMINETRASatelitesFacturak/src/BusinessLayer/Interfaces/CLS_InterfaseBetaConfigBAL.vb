@@ -16,6 +16,11 @@ Namespace BusinessLayer.Interfaces
 
         Public Const BookTemplateVersion As String = "1.0.0.0"
 
+        ''' <summary>The Beta interface's configuration, as its book holds it.</summary>
+        Public Function LoadConfiguration() As CLS_InterfaseBetaConfigInfo
+            Return dq.GetConfiguration()
+        End Function
+
         ''' <summary>The book CLS_InterfaseBetaConfigDAO reads and writes, with a template of its fields.</summary>
         Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
             Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_InterfaseBetaConfigDAO.m_BookNamePrefix, CLS_InterfaseBetaConfigDAO.m_BookNamePrefix, BookTemplateVersion, CLS_InterfaseBetaConfigDAO.m_BookNamePrefix, {

@@ -6,6 +6,8 @@ Namespace EntityObjects.cfdv3
     Public Partial Class Comprobante
         Public Const [Namespace] As String = "http://www.sat.gob.mx/cfd/3"
         Private Shared sSerializer As System.Xml.Serialization.XmlSerializer
+        <System.Xml.Serialization.XmlElementAttribute("Emisor")>
+        Public Property Emisor As ComprobanteEmisor
         <System.Xml.Serialization.XmlElementAttribute("Receptor")>
         Public Property Receptor As ComprobanteReceptor
         <System.Xml.Serialization.XmlElementAttribute("Complemento")>
