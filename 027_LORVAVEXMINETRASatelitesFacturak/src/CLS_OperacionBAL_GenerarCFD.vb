@@ -364,7 +364,7 @@ Partial Public Class CLS_OperacionBAL
                         cdet.documentStructureVersion = "AMC7.1"
                         cdet.referenceIdentification = OperIx.NumeroRemision
                         cdet.referenceDate = OperIx.Observaciones4
-                        cdet.glnBuyer = ObtenerGLNPorPlanta(OperIx.Receptor.Rfc)
+                        cdet.glnBuyer = BuyBascheInvoceAdenda(OperIx.Receptor.Rfc)
                         ' The seller location number is the supplier key left-padded with zeros to
                         ' 13 characters. For example, "4521" becomes "0000000004521", and longer
                         ' keys stay unchanged.
