@@ -15,5 +15,7 @@ namespace CFDLib.Entities
         public string Estado { get; set; }
         public string Pais { get; set; }
         public string CodigoPostal { get; set; }
+        /// <summary>The place of issue as the voucher's header states it (an issuing address's).</summary>
+        public string LugarExpedicion { get; set; }
     }
 }
