@@ -152,10 +152,10 @@ namespace CFDLib.Bussines
         }
 
         /// <summary>
-        /// Cancels CFDIs at InvoiceOne (production) with the CSD in PFX form; errors lists the
-        /// UUIDs the service didn't cancel.
+        /// Cancels CFDIs at InvoiceOne (production) with the CSD in PFX form; acuseXml holds the
+        /// acknowledgement when the service cancelled every UUID, else it is empty.
         /// </summary>
-        public void InvoiceOneCancelaCFDI(string usuario, string password, string rfcEmisor, string[] uuids, byte[] pfx, string pfxPassword, ref string errors)
+        public void InvoiceOneCancelaCFDI(string usuario, string password, string rfcEmisor, string[] uuids, byte[] pfx, string pfxPassword, ref string acuseXml)
         {
             IOAcuseCancelacion acuse = InvoiceOneCancela(true, usuario, password, rfcEmisor, uuids, pfx, pfxPassword);
             List<string> notCancelled = new List<string>();
@@ -169,7 +169,88 @@ namespace CFDLib.Bussines
                     }
                 }
             }
-            errors = string.Join(Environment.NewLine, notCancelled.ToArray());
+            acuseXml = acuse != null && notCancelled.Count == 0 ? acuse.XmlAcuse : string.Empty;
+        }
+
+        /// <summary>
+        /// The SAT status of a CFDI as InvoiceOne reports it.
+        /// </summary>
+        public CfdiStatusInfo InvoiceOneConsultaCFDI(bool enProduccion, string usuario, string password, string uuid, string rfcEmisor, string rfcReceptor, decimal total)
+        {
+            using (TimbreCFDI service = new TimbreCFDI())
+            {
+                IOEstatusCfdi estatus = service.consultaEstatusCFDI(usuario, password, enProduccion, new Guid(uuid.Trim()), rfcEmisor, rfcReceptor, total);
+                return new CfdiStatusInfo { UUID = uuid, Fecha = DateTime.Now, PAC = "InvoiceOne", Estatus = estatus.Estado, EsCancelable = estatus.EsCancelable, EstatusCancelacion = estatus.EstatusCancelacion };
+            }
+        }
+
+        /// <summary>The UUIDs whose cancellation the receiver (rfc) has still to accept or reject.</summary>
+        public List<string> InvoiceOneCancelacionesPendientesPorResponder(bool enProduccion, string usuario, string password, string rfc)
+        {
+            List<string> uuids = new List<string>();
+            using (TimbreCFDI service = new TimbreCFDI())
+            {
+                Guid[] pendientes = service.consultaPendientesPorResponder(usuario, password, enProduccion, rfc);
+                if (pendientes != null)
+                {
+                    foreach (Guid uuid in pendientes)
+                    {
+                        uuids.Add(uuid.ToString().ToUpper());
+                    }
+                }
+            }
+            return uuids;
+        }
+
+        /// <summary>The receiver (rfc) accepts the cancellation of the CFDIs; one status a UUID.</summary>
+        public List<CfdiStatusInfo> InvoiceOneAceptaCancelacion(bool enProduccion, string usuario, string password, string rfc, string[] uuids, byte[] pfx, string pfxPassword)
+        {
+            return InvoiceOneRespondeCancelacion(enProduccion, usuario, password, rfc, uuids, true, pfx, pfxPassword);
+        }
+
+        /// <summary>The receiver (rfc) rejects the cancellation of the CFDIs; one status a UUID.</summary>
+        public List<CfdiStatusInfo> InvoiceOneRechazaCancelacion(bool enProduccion, string usuario, string password, string rfc, string[] uuids, byte[] pfx, string pfxPassword)
+        {
+            return InvoiceOneRespondeCancelacion(enProduccion, usuario, password, rfc, uuids, false, pfx, pfxPassword);
+        }
+
+        /// <summary>
+        /// Cancels one CFDI at Edicom with the CSD in PFX form; EstatusCancelacion is Cancelado when
+        /// the SAT's acknowledgement (AcuseXml) reports it cancelled, else the SAT's code.
+        /// </summary>
+        public CfdiStatusInfo EdicomCancelaCFDI(bool enProduccion, string usuario, string password, string rfcEmisor, string rfcReceptor, string uuid, decimal total, byte[] pfx, string pfxPassword)
+        {
+            string acuse = EdicomCancela(enProduccion, usuario, password, rfcEmisor, new string[] { uuid }, pfx, pfxPassword);
+            return new CfdiStatusInfo { UUID = uuid, Fecha = DateTime.Now, PAC = "Edicom", AcuseXml = acuse, EstatusCancelacion = EstatusEnAcuse(acuse, uuid) };
+        }
+
+        /// <summary>
+        /// Cancels CFDIs at Edicom (production) with the CSD in PFX form; acuse (and the result)
+        /// holds the SAT's acknowledgement when every UUID was cancelled, else it is empty.
+        /// </summary>
+        public string EdicomCancelaCFDI(string usuario, string password, string rfcEmisor, string[] uuids, byte[] pfx, string pfxPassword, ref string acuse)
+        {
+            string xml = EdicomCancela(true, usuario, password, rfcEmisor, uuids, pfx, pfxPassword);
+            acuse = string.Empty;
+            foreach (string uuid in uuids)
+            {
+                if (EstatusEnAcuse(xml, uuid) != "Cancelado")
+                {
+                    return acuse;
+                }
+            }
+            acuse = xml;
+            return acuse;
+        }
+
+        /// <summary>The SAT status of a CFDI as Edicom reports it.</summary>
+        public CfdiStatusInfo EdicomConsultaCFDI(bool enProduccion, string usuario, string password, string rfcEmisor, string rfcReceptor, string uuid, decimal total)
+        {
+            using (CFDLib.CFDIEdicom.CFDiService service = new CFDLib.CFDIEdicom.CFDiService())
+            {
+                CFDLib.CFDIEdicom.CfdiStatus estatus = service.getCfdiStatus(usuario, password, rfcEmisor, rfcReceptor, uuid, total, !enProduccion);
+                return new CfdiStatusInfo { UUID = uuid, Fecha = DateTime.Now, PAC = "Edicom", Estatus = estatus.status, EsCancelable = estatus.isCancelable, EstatusCancelacion = estatus.cancelStatus };
+            }
         }
 
         /// <summary>
@@ -184,6 +265,73 @@ namespace CFDLib.Bussines
             string answer = lib_rest2.H.cancela_uuid(usuario, password, rfcEmisor, uuid, Convert.FromBase64String(certificateBase64),
                 Convert.FromBase64String(keyBase64), keyPassword, !enProduccion, true);
             return new CfdiStatusInfo { UUID = uuid, Fecha = DateTime.Now, PAC = "ComercioDigital", AcuseXml = answer };
+        }
+
+        /// <summary>
+        /// Cancels one CFDI at Comercio Digital (production or test), signed by the issuer's RFC;
+        /// acuse holds the service's answer.
+        /// </summary>
+        public void ComercioDigitalCancelaCFDI33(bool enProduccion, string version, string rfcEmisor, string uuid, string keyPassword, string keyBase64,
+            string certificateBase64, string emailEmisor, string emailReceptor, ref string acuse)
+        {
+            acuse = ComercioDigitalCancelaCFDI33(enProduccion, rfcEmisor, string.Empty, version, rfcEmisor, uuid, keyPassword, keyBase64, certificateBase64,
+                emailEmisor, emailReceptor, null, 0m, null).AcuseXml;
+        }
+
+        private static List<CfdiStatusInfo> InvoiceOneRespondeCancelacion(bool enProduccion, string usuario, string password, string rfc, string[] uuids, bool aceptar, byte[] pfx, string pfxPassword)
+        {
+            Guid[] list = new Guid[uuids.Length];
+            for (int i = 0; i < uuids.Length; i++)
+            {
+                list[i] = new Guid(uuids[i].Trim());
+            }
+            List<CfdiStatusInfo> result = new List<CfdiStatusInfo>();
+            using (TimbreCFDI service = new TimbreCFDI())
+            {
+                IOAcuseCancelacion acuse = service.respondeSolicitudCancelacion(usuario, password, enProduccion, rfc, list, aceptar, Convert.ToBase64String(pfx), pfxPassword);
+                if (acuse == null || acuse.ComprobantesCancelado == null)
+                {
+                    return result;
+                }
+                foreach (ComprobanteCancelado comprobante in acuse.ComprobantesCancelado)
+                {
+                    result.Add(new CfdiStatusInfo { UUID = comprobante.UUID.ToString().ToUpper(), Fecha = DateTime.Now, PAC = "InvoiceOne", AcuseXml = acuse.XmlAcuse, EstatusCancelacion = comprobante.Cancelado.ToString() });
+                }
+            }
+            return result;
+        }
+
+        private static string EdicomCancela(bool enProduccion, string usuario, string password, string rfcEmisor, string[] uuids, byte[] pfx, string pfxPassword)
+        {
+            using (CFDLib.CFDIEdicom.CFDiService service = new CFDLib.CFDIEdicom.CFDiService())
+            {
+                return service.cancelCfdi(usuario, password, rfcEmisor, uuids, pfx, pfxPassword, !enProduccion);
+            }
+        }
+
+        /// <summary>
+        /// "Cancelado" when the SAT's cancellation acknowledgement gives the UUID the code 201
+        /// (cancelled) or 202 (cancelled before), else that code; empty when the UUID is absent.
+        /// </summary>
+        private static string EstatusEnAcuse(string acuse, string uuid)
+        {
+            if (string.IsNullOrEmpty(acuse))
+            {
+                return string.Empty;
+            }
+            XmlDocument document = new XmlDocument();
+            document.LoadXml(acuse);
+            foreach (XmlNode folio in document.SelectNodes("//*[local-name()='Folios']"))
+            {
+                XmlNode id = folio.SelectSingleNode("*[local-name()='UUID']");
+                XmlNode estatus = folio.SelectSingleNode("*[local-name()='EstatusUUID']");
+                if (id != null && estatus != null && string.Equals(id.InnerText.Trim(), uuid.Trim(), StringComparison.OrdinalIgnoreCase))
+                {
+                    string codigo = estatus.InnerText.Trim();
+                    return codigo == "201" || codigo == "202" ? "Cancelado" : codigo;
+                }
+            }
+            return string.Empty;
         }
 
         private static IOAcuseCancelacion InvoiceOneCancela(bool enProduccion, string usuario, string password, string rfcEmisor, string[] uuids, byte[] pfx, string pfxPassword)

@@ -45,5 +45,32 @@ namespace CFDLib.CFDIEdicom
         {
             return (byte[])this.Invoke("getCfdiRetencionesTest", new object[] { user, password, file })[0];
         }
+
+        /// <summary>
+        /// Cancels the issuer's CFDIs, signed with its PFX; returns the SAT's acknowledgement (XML).
+        /// </summary>
+        [SoapDocumentMethod("", RequestNamespace = Ns, ResponseNamespace = Ns, Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+        [return: XmlElement("cancelCfdiReturn")]
+        public string cancelCfdi(string user, string password, string rfcEmisor, string[] uuids, [XmlElement(DataType = "base64Binary")] byte[] pfx, string pfxPassword, bool test)
+        {
+            return (string)this.Invoke("cancelCfdi", new object[] { user, password, rfcEmisor, uuids, pfx, pfxPassword, test })[0];
+        }
+
+        /// <summary>The SAT status of a CFDI.</summary>
+        [SoapDocumentMethod("", RequestNamespace = Ns, ResponseNamespace = Ns, Use = SoapBindingUse.Literal, ParameterStyle = SoapParameterStyle.Wrapped)]
+        [return: XmlElement("getCfdiStatusReturn")]
+        public CfdiStatus getCfdiStatus(string user, string password, string rfcEmisor, string rfcReceptor, string uuid, decimal total, bool test)
+        {
+            return (CfdiStatus)this.Invoke("getCfdiStatus", new object[] { user, password, rfcEmisor, rfcReceptor, uuid, total, test })[0];
+        }
+    }
+
+    /// <summary>The SAT status of a CFDI as Edicom's service hands it on.</summary>
+    [XmlType(Namespace = "http://tempuri.org/")]
+    public class CfdiStatus
+    {
+        public string status { get; set; }
+        public string isCancelable { get; set; }
+        public string cancelStatus { get; set; }
     }
 }

@@ -11,7 +11,7 @@ namespace CFDLib.CFDIInvoiceOne
 	[GeneratedCode("System.Web.Services", "4.8.3761.0")]
 	[DebuggerStepThrough]
 	[WebServiceBinding(Name = "TimbreCFDISoap", Namespace = "http://tempuri.org/")]
-	public class TimbreCFDI : SoapHttpClientProtocol
+	public partial class TimbreCFDI : SoapHttpClientProtocol
 	{
 		private SoapHeaderAplicativoGratuito soapHeaderAplicativoGratuitoValueField;
 
