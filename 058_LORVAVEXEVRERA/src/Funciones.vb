@@ -292,6 +292,10 @@ Public NotInheritable Class Funciones
         End Try
         Return NewStr
     End Function
+    ''' <summary>The letters of the text, in their order; digits, spaces and signs are dropped.</summary>
+    Public Shared Function Letras(ByVal Texto As String) As String
+        Return New String(Texto.Where(Function(c) Char.IsLetter(c)).ToArray())
+    End Function
     'SplitDate
     'Splits a DataRange into a specified number of segments
     Public Enum eSplitDateMode

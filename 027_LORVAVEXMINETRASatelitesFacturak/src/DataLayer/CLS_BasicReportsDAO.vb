@@ -594,7 +594,7 @@ Public Class CLS_BasicReportsDAO
             ' Both table names are looked up on every call, before the script runs. A failed
             ' lookup is reported through the same catch as a failed script.
             Dim HeaderTableName As String = MOD_Funciones.GetHeaderTableNameConcentrador("", LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
-            Dim BookTableName As String = MOD_Funciones.GetBookTableName(CLS_CertificadoDAO.BookName, LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
+            Dim BookTableName As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(CLS_CertificadoDAO.BookName, LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
 
             ' Action is substituted before the table names, and the result is sent as one batch.
             ' The existence check and the execution are separate calls, so another process can
@@ -630,7 +630,7 @@ Public Class CLS_BasicReportsDAO
             End If
 
             Dim HeaderTableName As String = MOD_Funciones.GetHeaderTableNameConcentrador("", LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
-            Dim BookTableName As String = MOD_Funciones.GetBookTableName(CLS_CertificadoDAO.BookName, LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
+            Dim BookTableName As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(CLS_CertificadoDAO.BookName, LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
 
             SqlHelper.ExecuteNonQuery(MOD_Scripts.GetImportResultProcedureScript().Replace("", Action).Replace("", HeaderTableName).Replace("", BookTableName), LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
 

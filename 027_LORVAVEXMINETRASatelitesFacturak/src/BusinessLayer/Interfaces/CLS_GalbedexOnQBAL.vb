@@ -1223,6 +1223,13 @@ Public Class CLS_GalbedexOnQBAL
         End Try
     End Sub
     ''' <summary>
+    ''' The text with only its letters, digits and spaces, so that it can stand in a LIKE pattern
+    ''' of the concepts' catalogue.
+    ''' </summary>
+    Private Function CaracteresPermitidos(ByVal Texto As String) As String
+        Return New String(Texto.Where(Function(c) Char.IsLetterOrDigit(c) OrElse c = " "c).ToArray()).Trim
+    End Function
+    ''' <summary>
     ''' Returns True when the value appears as NoConcepto in the details table; a missing or empty
     ''' table gives False. GetDetailsTable is called again for every concept checked.
     ''' </summary>
