@@ -3,7 +3,7 @@ Imports System.Xml.Serialization
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Facturak.DataAccessObjects
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Common
-Imports LORVAVEX.EVRERA.BusinessLayer.CLS_WebService
+Imports ConnectorSATCore.BusinessLayer.CLS_WebService
 Imports LORVAVEX.EVRERA.BusinessLayer.Cryptography
 Imports LORVAVEX.MINETRA.Core.Common
 Imports LORVAVEX.MINETRA.Procnasa.DataAccessObjects
