@@ -214,6 +214,11 @@ Partial Public Class CLS_ImportCFDBAL
         Return ObtenerCertificadoBase64(noCertificado)
     End Function
 
+    ''' <summary>A seal or certificate (Base64) without the line breaks it was read with.</summary>
+    Private Function GetSelloDigitaltrimCR(ByVal Sello As String) As String
+        Return Sello.Replace(vbCr, String.Empty).Replace(vbLf, String.Empty).Trim
+    End Function
+
     Private Function ObtenerCertificadoBase64(ByVal noCertificado As String) As String
 
         Try
