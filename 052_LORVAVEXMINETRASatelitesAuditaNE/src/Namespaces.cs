@@ -38,7 +38,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.N
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.ValesDeDespensa { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ESatProcess { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Logic { }
-namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.MonitorSAT { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.OTROS.NOM { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.OTROS.NOM._12 { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Reportes { }
