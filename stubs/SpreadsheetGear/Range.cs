@@ -29,43 +29,6 @@ namespace SpreadsheetGear
 
         public IRange Columns => this;
 
-        public IRange EntireColumn => new Range(sheet, 1, left, 1048576, right);
-
-        private string numberFormat;
-        public string NumberFormat
-        {
-            get => numberFormat;
-            set { numberFormat = value; Style(s => s.NumberFormat.Format = value); }
-        }
-
-        public IFont Font => new RangeFont(this);
-
-        public IInterior Interior => new RangeInterior(this);
-
-        private void Style(Action<ClosedXML.Excel.IXLStyle> apply) => sheet.Styles.Add((top, left, bottom, right, apply));
-
-        private sealed class RangeFont : IFont
-        {
-            private readonly Range range;
-            private bool bold;
-            private double size;
-            internal RangeFont(Range range) { this.range = range; }
-            public bool Bold { get => bold; set { bold = value; range.Style(s => s.Font.Bold = value); } }
-            public double Size { get => size; set { size = value; range.Style(s => s.Font.FontSize = value); } }
-        }
-
-        private sealed class RangeInterior : IInterior
-        {
-            private readonly Range range;
-            private System.Drawing.Color color;
-            internal RangeInterior(Range range) { this.range = range; }
-            public System.Drawing.Color Color
-            {
-                get => color;
-                set { color = value; range.Style(s => s.Fill.BackgroundColor = ClosedXML.Excel.XLColor.FromColor(value)); }
-            }
-        }
-
         public object Value
         {
             get => sheet.Get(top, left);
@@ -88,6 +51,38 @@ namespace SpreadsheetGear
                     var value = dataTable.Rows[r][c];
                     sheet.Set(first + r, left + c, value == DBNull.Value ? null : allText ? Convert.ToString(value) : value);
                 }
+        }
+
+        private (int, int, int, int) Key => (top, left, bottom, right);
+
+        public IFont Font => new Font(this);
+
+        public IRange EntireColumn => new Range(sheet, 1, left, 1048576, right);
+
+        public string NumberFormat
+        {
+            get => sheet.Formats.TryGetValue(Key, out var format) ? format : "General";
+            set => sheet.Formats[Key] = value;
+        }
+
+        internal bool Bold
+        {
+            get => sheet.Bold.Contains(Key);
+            set { if (value) sheet.Bold.Add(Key); else sheet.Bold.Remove(Key); }
+        }
+
+        internal double FontSize
+        {
+            get => sheet.FontSizes.TryGetValue(Key, out var size) ? size : 11;
+            set => sheet.FontSizes[Key] = value;
+        }
+
+        public IInterior Interior => new Interior(this);
+
+        internal System.Drawing.Color Fill
+        {
+            get => sheet.Fills.TryGetValue(Key, out var color) ? color : System.Drawing.Color.Empty;
+            set => sheet.Fills[Key] = value;
         }
 
         public void AutoFit()
