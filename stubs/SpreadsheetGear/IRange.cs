@@ -8,15 +8,17 @@ namespace SpreadsheetGear
         /// <summary>The range given in A1 notation ("B2" or "A1:C3"), relative to this range.</summary>
         IRange this[string address] { get; }
         IRange Columns { get; }
-        /// <summary>The whole columns of the range.</summary>
-        IRange EntireColumn { get; }
-        /// <summary>The Excel number format of the range's cells, written when saved.</summary>
-        string NumberFormat { get; set; }
-        IFont Font { get; }
-        IInterior Interior { get; }
         object Value { get; set; }
         /// <summary>Writes the column names in the first row and the rows below, from the range's top-left cell.</summary>
         void CopyFromDataTable(DataTable dataTable, Data.SetDataFlags flags);
+        /// <summary>The font of the range's cells (its boldness is written with the sheet).</summary>
+        IFont Font { get; }
+        /// <summary>The fill of the range's cells (its colour is written with the sheet).</summary>
+        IInterior Interior { get; }
+        /// <summary>The whole columns the range spans.</summary>
+        IRange EntireColumn { get; }
+        /// <summary>The number format of the range's cells, written with the sheet.</summary>
+        string NumberFormat { get; set; }
         /// <summary>Marks the columns of the range to be sized to their content when saved.</summary>
         void AutoFit();
     }

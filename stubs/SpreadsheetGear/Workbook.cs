@@ -38,10 +38,14 @@ namespace SpreadsheetGear
                     var target = book.Worksheets.Add(sheet.Name);
                     foreach (var cell in sheet.Values)
                         target.Cell(cell.Key.Row, cell.Key.Column).Value = XLCellValue.FromObject(cell.Value);
-                    foreach (var style in sheet.Styles)
-                        style.Apply(style.Top == 1 && style.Bottom == 1048576
-                            ? target.Columns(style.Left, style.Right).Style
-                            : target.Range(style.Top, style.Left, style.Bottom, style.Right).Style);
+                    foreach (var range in sheet.Bold)
+                        target.Range(range.Item1, range.Item2, range.Item3, range.Item4).Style.Font.Bold = true;
+                    foreach (var format in sheet.Formats)
+                        target.Range(format.Key.Item1, format.Key.Item2, format.Key.Item3, format.Key.Item4).Style.NumberFormat.Format = format.Value;
+                    foreach (var size in sheet.FontSizes)
+                        target.Range(size.Key.Item1, size.Key.Item2, size.Key.Item3, size.Key.Item4).Style.Font.FontSize = size.Value;
+                    foreach (var fill in sheet.Fills)
+                        target.Range(fill.Key.Item1, fill.Key.Item2, fill.Key.Item3, fill.Key.Item4).Style.Fill.BackgroundColor = XLColor.FromColor(fill.Value);
                     foreach (var column in sheet.AutoFitColumns)
                         target.Column(column).AdjustToContents();
                 }
@@ -63,14 +67,13 @@ namespace SpreadsheetGear
                 if (sheet.Values.Count == 0) continue;
                 int lastRow = sheet.Values.Keys.Max(k => k.Row), lastColumn = sheet.Values.Keys.Max(k => k.Column);
                 bool text = (flags & (Data.GetDataFlags.FormattedText | Data.GetDataFlags.NoColumnTypes)) != 0;
-                bool headers = (flags & Data.GetDataFlags.NoColumnHeaders) == 0;
                 for (int c = 1; c <= lastColumn; c++)
                 {
-                    var name = headers ? Convert.ToString(sheet.Get(1, c)) : null;
+                    var name = Convert.ToString(sheet.Get(1, c));
                     if (string.IsNullOrEmpty(name) || table.Columns.Contains(name)) name = "Column" + c;
                     table.Columns.Add(name, text ? typeof(string) : typeof(object));
                 }
-                for (int r = headers ? 2 : 1; r <= lastRow; r++)
+                for (int r = 2; r <= lastRow; r++)
                 {
                     var row = table.NewRow();
                     for (int c = 1; c <= lastColumn; c++)
