@@ -292,7 +292,7 @@ namespace AuditaNET.Forms
                         break;
                     }
                 }
-                var val = CLS_Functions.ChangeConfig99Connection(Convert.ToInt32(request[0].IdProyecto));
+                CLS_Functions.ChangeConfig99Connection(Convert.ToInt32(request[0].IdProyecto));
                 DataTable dt = new DataTable();
                 // Unlike the count call in GetPaginas, this one passes the project-local page
                 // index and 1 in the last position, and it returns the voucher rows.

@@ -9,5 +9,12 @@ namespace DevExpress.XtraGrid
         {
             foreach (var i in items) Add(i);
         }
+
+        public GridGroupSummaryItem Add(DevExpress.Data.SummaryItemType summaryType, string fieldName, Columns.GridColumn showInGroupColumnFooter, string displayFormat)
+        {
+            var item = new GridGroupSummaryItem(summaryType, fieldName, showInGroupColumnFooter, displayFormat);
+            Add(item);
+            return item;
+        }
     }
 }

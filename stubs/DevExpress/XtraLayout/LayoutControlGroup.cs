@@ -31,6 +31,11 @@ namespace DevExpress.XtraLayout
         public bool ExpandButtonVisible { get; set; }
         public bool Enabled { get; set; } = true;
 
+        public LayoutControlItem AddItem()
+        {
+            return AddItem(new LayoutControlItem());
+        }
+
         public LayoutControlItem AddItem(BaseLayoutItem item)
         {
             items.Add(item);

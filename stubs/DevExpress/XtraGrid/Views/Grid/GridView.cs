@@ -125,6 +125,9 @@ namespace DevExpress.XtraGrid.Views.Grid
             EndUpdate();
         }
 
+        /// <summary>The rows keep one height here, so the automatic height changes nothing.</summary>
+        public void BestFitColumns(bool applyAutoHeight) { BestFitColumns(); }
+
         /// <summary>The shown columns and the text of each shown row, as exports write them.</summary>
         internal void GetTable(out List<string> headers, out List<object[]> rows)
         {
