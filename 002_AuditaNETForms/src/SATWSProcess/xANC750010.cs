@@ -16,6 +16,8 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			InitializeComponent();
 		}
+		/// <summary>The runs the combo offers, in its order: days back, by year, by month and year.</summary>
+		public enum TipoEjecucion { DiasAtras, PorAnio, PorAnioMes }
 		private int IdProject { get; set; }
 		CLS_Solicitud_BAL SolicitudSATBAL = new CLS_Solicitud_BAL("");
 		DataTable dtEmpresa = new DataTable();
