@@ -53,6 +53,38 @@ namespace SpreadsheetGear
                 }
         }
 
+        private (int, int, int, int) Key => (top, left, bottom, right);
+
+        public IFont Font => new Font(this);
+
+        public IRange EntireColumn => new Range(sheet, 1, left, 1048576, right);
+
+        public string NumberFormat
+        {
+            get => sheet.Formats.TryGetValue(Key, out var format) ? format : "General";
+            set => sheet.Formats[Key] = value;
+        }
+
+        internal bool Bold
+        {
+            get => sheet.Bold.Contains(Key);
+            set { if (value) sheet.Bold.Add(Key); else sheet.Bold.Remove(Key); }
+        }
+
+        internal double FontSize
+        {
+            get => sheet.FontSizes.TryGetValue(Key, out var size) ? size : 11;
+            set => sheet.FontSizes[Key] = value;
+        }
+
+        public IInterior Interior => new Interior(this);
+
+        internal System.Drawing.Color Fill
+        {
+            get => sheet.Fills.TryGetValue(Key, out var color) ? color : System.Drawing.Color.Empty;
+            set => sheet.Fills[Key] = value;
+        }
+
         public void AutoFit()
         {
             for (int c = left; c <= right; c++) sheet.AutoFitColumns.Add(c);

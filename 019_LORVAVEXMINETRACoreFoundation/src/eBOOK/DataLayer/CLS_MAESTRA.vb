@@ -14,9 +14,9 @@ Namespace eBOOK.DataLayer
         ''' The header table of the book: the one its catalogue entry names, T_Id when it names
         ''' none, or the book's own name for a book the catalogue does not hold.
         ''' </summary>
-        Public Function GetHeaderTableName(ByVal BookName As String) As String
-            Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(BookName)
-            If Book Is Nothing Then Return BookName
+        Public Function GetHeaderTableName(ByVal LibraryName As String) As String
+            Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(LibraryName)
+            If Book Is Nothing Then Return LibraryName
             Return If(String.IsNullOrEmpty(Book.HeaderTableName), String.Format("T_{0}", Book.Id), Book.HeaderTableName)
         End Function
 
@@ -35,6 +35,12 @@ Namespace eBOOK.DataLayer
             Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(BookName)
             If Book Is Nothing Then Return BookName & "_DET"
             Return If(String.IsNullOrEmpty(Book.DetailTableName), String.Format("TD_{0}", Book.Id), Book.DetailTableName)
+        End Function
+
+        ''' <summary>The detail table of the book with this number.</summary>
+        Public Function GetDetailTableName(ByVal BookId As Integer) As String
+            Dim Book As CLS_BookInfo = New CLS_Conf_Bloq(ConnectionString).GetBook(BookId)
+            Return If(Book Is Nothing, String.Format("TD_{0}", BookId), GetDetailTableName(Book.Name))
         End Function
 
         ''' <summary>The book whose header table this is (0 when none).</summary>
