@@ -1,32 +1,21 @@
 using System;
-using System.Collections.Generic;
 using System.Xml.Linq;
 using LORVAVEX.EVRERA.BusinessLayer;
-using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace AuditaNET.Classes
 {
     /// <summary>
-    /// The program's client of the request service, written from its callers: the Core client with the program's
-    /// configuration (its Estuder database and project), and the package and download calls its web-service windows
-    /// make.
+    /// The program's client of the request service, written from its callers: the Core client, and the package and
+    /// download calls its web-service windows make.
     /// </summary>
     public class CLS_RequestService : LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_RequestService
     {
-        public CLS_RequestService() : base(CONFIG?.EstuderConnectionString)
+        public CLS_RequestService()
         {
         }
 
         public CLS_RequestService(string EstuderConnectionString) : base(EstuderConnectionString)
         {
-        }
-
-        /// <summary>Envelope of a call made for the project the program is signed into.</summary>
-        public XDocument CreateXML_Call(string Entity, Dictionary<string, string> Parameters)
-        {
-            int projectId;
-            int.TryParse(CONFIG?.ProjectCode, out projectId);
-            return CreateXML_Call(Entity, Parameters, projectId);
         }
 
         public XDocument GetPackageBackSAT(XDocument Call) => Send("GetPackageBackSAT", Call, null);
@@ -58,7 +47,7 @@ namespace AuditaNET.Classes
         /// </summary>
         public static bool CanUseAnalysisByWS(string RFC)
         {
-            return CanBackupOnServer(RFC, "AuditaNET");
+            return CanBackupOnServer(RFC);
         }
     }
 }
