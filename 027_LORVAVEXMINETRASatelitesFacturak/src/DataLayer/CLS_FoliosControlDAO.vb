@@ -205,7 +205,7 @@ Namespace DataLayer
                 Dim HeaderCB As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(BookName, ConnectionString)
                 Dim strConexion As String = CLS_SerieDAO.BookName
                 Dim strResult As String = CoreFoundation.eBOOK.DataLayer.Functions.GetFolioSerie(strConexion, ConnectionString)
-                Dim strFolio As String = Funciones.DesEncriptar(strResult)
+                Dim strFolio As String = Funciones.Decodifica_(strResult)
                 ' Quotes are doubled because the series is embedded as a SQL string literal.
                 Dim strSerie As String = Funciones.Letras(strFolio).Replace("'", "''")
                 Dim mySerie_ As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(CLS_TipoComprobanteDAO.BookName, ConnectionString)
@@ -316,7 +316,7 @@ Namespace DataLayer
                 Dim HeaderCB As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(BookName, ConnectionString)
                 Dim strConexion As String = CLS_SerieDAO.BookName
                 Dim strResult As String = CoreFoundation.eBOOK.DataLayer.Functions.GetFolioSerie(strConexion, ConnectionString)
-                Dim strFolio As String = Funciones.DesEncriptar(strResult)
+                Dim strFolio As String = Funciones.Decodifica_(strResult)
                 Dim strSerie As String = Funciones.Letras(strFolio).Replace("'", "''")
                 Dim mySerie_ As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(CLS_TipoComprobanteDAO.BookName, ConnectionString)
 

@@ -227,7 +227,7 @@ Namespace DataLayer
             ' written as a text literal.
             ssql = "UPDATE [{0}] SET [{1}] = '{2}'"
             'Reseteo de Claves 
-            DataAccess.SqlHelper.ExecuteNonQuery(String.Format(ssql, Libro.CLS_CONFIG.m_BookName, Consts.GetRootName, BusinessLayer.CLS_Encryption.Encrypt(Format(Now.AddDays(30), Consts.fmedmy))), CONFIG.CONN_STRING_BOOK)
+            DataAccess.SqlHelper.ExecuteNonQuery(String.Format(ssql, Libro.CLS_CONFIG.m_BookName, Consts.GetRootName, EVRERA.BusinessLayer.CLS_Encryption.Encrypt(Format(Now.AddDays(30), Consts.fmedmy))), CONFIG.CONN_STRING_BOOK)
         End Sub
 
 #End Region

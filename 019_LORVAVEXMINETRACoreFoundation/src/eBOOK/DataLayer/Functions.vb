@@ -88,6 +88,12 @@ Namespace eBOOK.DataLayer
             Return GetTable(Connection(ConnectionString), Sql)
         End Function
 
+        ''' <summary>The folio series key of a book as stored (encoded): the SerialKey of its latest header row, empty when there is none.</summary>
+        Public Function GetFolioSerie(ByVal BookName As String, Optional ByVal ConnectionString As String = Nothing) As String
+            Dim Rows = GetTable(Connection(ConnectionString), String.Format("SELECT [SerialKey] FROM [{0}] ORDER BY [{1}] DESC", GetHeaderTableName(BookName, ConnectionString), DocumentNumberField))
+            Return If(Rows.Rows.Count = 0 OrElse IsDBNull(Rows.Rows(0)(0)), String.Empty, CStr(Rows.Rows(0)(0)))
+        End Function
+
         ''' <summary>Name, type and length of each column of the table.</summary>
         Public Function getTableSchema(ByVal TableName As String, Optional ByVal ConnectionString As String = Nothing) As DataTable
             Return GetTable(Connection(ConnectionString), String.Format("SELECT [{0}], [{1}], [{2}] FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @p0 ORDER BY ORDINAL_POSITION",
