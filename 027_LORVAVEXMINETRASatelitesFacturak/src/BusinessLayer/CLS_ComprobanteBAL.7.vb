@@ -168,10 +168,10 @@ Partial Public Class CLS_ComprobanteBAL
                             parameters.Add("@BookId", ComprobanteInfo.ComprobanteBookId)
                             parameters.Add("@IsFromCR", 0)
 
-                            If Not Directory.Exists(String.Format("{0}", Windows.Forms.Application.StartupPath)) Then
-                                Directory.CreateDirectory(String.Format("{0}", Windows.Forms.Application.StartupPath))
+                            If Not Directory.Exists(String.Format("{0}", System.Windows.Forms.Application.StartupPath)) Then
+                                Directory.CreateDirectory(String.Format("{0}", System.Windows.Forms.Application.StartupPath))
                             End If
-                            ReportRPTFilePath = eReportBAL.GetRPTFilePath(String.Format("{0}", Windows.Forms.Application.StartupPath), ReportInfo.Id)
+                            ReportRPTFilePath = eReportBAL.GetRPTFilePath(String.Format("{0}", System.Windows.Forms.Application.StartupPath), ReportInfo.Id)
 
                             'Colocar el QRCode para el archivo PDF
                             Dim QrCodeBAL As New CLS_QRCodeBAL()

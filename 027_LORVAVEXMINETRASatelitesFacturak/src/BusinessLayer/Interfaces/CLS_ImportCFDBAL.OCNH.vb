@@ -12,7 +12,7 @@ Namespace BusinessLayer.Interfaces
 
         ''' <summary>True when the PDF's text holds the company's name (case and surrounding spaces ignored).</summary>
         Private Function PdfContainRazonSocial(ByVal PdfPath As String, ByVal RazonSocial As String) As Boolean
-            Dim PdfText As String = LORVAVEX.PDFREADER.PdfReader.GetPdfText(PdfPath)
+            Dim PdfText As String = String.Join(" ", LORVAVEX.PDFREADER.PdfReader.GetPdfText(PdfPath).Select(Function(Page) Page.Text))
             Return Not String.IsNullOrWhiteSpace(PdfText) AndAlso PdfText.ToUpper.Contains(RazonSocial.Trim.ToUpper)
         End Function
 
