@@ -15,5 +15,10 @@ Namespace eBook.DataLayer.InternalBooks
         Public Function GetEntityObject(ByVal AssemblyName As String, ByVal BookName As String) As CLS_AppExtAssemblyBookConfigInfo
             Return Record(String.Format("{0} = @p0 AND {1} = @p1", Column("AssemblyName"), Column("BookName")), AssemblyName, BookName)
         End Function
+
+        ''' <summary>The books that the assembly installed.</summary>
+        Public Function GetEntityObjects(ByVal AssemblyName As String) As List(Of CLS_AppExtAssemblyBookConfigInfo)
+            Return Records(String.Format("{0} = @p0", Column("AssemblyName")), Nothing, {AssemblyName})
+        End Function
     End Class
 End Namespace

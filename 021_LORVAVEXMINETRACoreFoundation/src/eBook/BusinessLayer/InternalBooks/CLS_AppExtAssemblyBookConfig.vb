@@ -14,5 +14,10 @@ Namespace eBook.BusinessLayer.InternalBooks
             Info.BookId = BookId
             If Info.Id = 0 Then DAL.InsertRecord(Info) Else DAL.UpdateRecord(Info)
         End Sub
+
+        ''' <summary>True once the satellite (assembly) has installed a book.</summary>
+        Public Function SatelliteIsInstalled(ByVal AssemblyName As String) As Boolean
+            Return New CLS_AppExtAssemblyBookConfigDAL().GetEntityObjects(AssemblyName).Count > 0
+        End Function
     End Class
 End Namespace
