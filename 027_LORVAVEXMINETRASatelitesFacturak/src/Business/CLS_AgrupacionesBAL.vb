@@ -23,6 +23,10 @@ Namespace Business
             End Set
         End Property
 
+        ''' <summary>The default records of the book; none stand in the repository, so there is nothing to add.</summary>
+        Public Sub FillDefaulDataBase()
+        End Sub
+
         Public Overloads Function GetAgrupacionSinClasificar(ByVal Origen As String, ByVal TipoComprobante As String) As CLS_AgrupacionesInfo
             Return dq.GetAgrupacionSinClasificar(Origen, TipoComprobante)
         End Function

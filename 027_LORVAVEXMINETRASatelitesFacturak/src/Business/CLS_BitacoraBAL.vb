@@ -42,6 +42,31 @@ Namespace Business
                 ("SolicitudId", "SolicitudId", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, 10, False)})
         End Function
 
+        ''' <summary>Brings the log's book up to its template, the way the installer checks each book.</summary>
+        Public Sub AltergBitacora()
+            Dim Created As Boolean
+            Call New CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(GetBookStructure(GetType(CLS_BitacoraBAL).Assembly.GetName().Name), Created)
+        End Sub
+
+        ''' <summary>
+        ''' The subset over the log's book, found by its code (the index names it, several logs can
+        ''' have one each) or created read-only when missing. Nothing when the book is not registered.
+        ''' </summary>
+        Public Function GetOrCreateBitacoraSubset(ByVal Index As Integer) As CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_SubsetInfo
+            Dim Code As String = String.Format("{0} {1}", CLS_BitacoraDAL.m_BookName, Index)
+            Dim SubsetBAL As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
+            Dim Entity As CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_SubsetInfo = SubsetBAL.GetSubSetConfiguration(Code)
+            If Entity IsNot Nothing Then Return Entity
+            Dim BookId As Integer = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetId(CLS_BitacoraDAL.m_BookName)
+            If BookId <= 0 Then Return Nothing
+            Entity = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_SubsetInfo With {
+                .Code = Code, .Title = "Bitácora de importación", .AllowEdit = False, .AllowNew = False,
+                .DisplayExcelButton = True, .DisplayPreviewButton = True, .SourceId = BookId,
+                .SourceType = CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_SubsetInfo.eSubSetSourceType.Bitacora}
+            Entity.Id = SubsetBAL.Save(Entity)
+            Return Entity
+        End Function
+
         ''' <summary>Stores the log entry: updated when it has an Id, else inserted. Returns its Id.</summary>
         Public Function Save(ByVal BitacoraInfo As CLS_BitacoraInfo) As Integer
             If BitacoraInfo.Id > 0 Then

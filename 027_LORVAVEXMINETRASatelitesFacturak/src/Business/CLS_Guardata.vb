@@ -711,7 +711,7 @@ Namespace Business
 
                 ' Header table name of the Comprobante entity, as resolved by CLS_MAESTRA. It is
                 ' concatenated into the query below.
-                Dim TableName As String = MaestraBAL.GetHeaderTableName(BusinessLayer.CLS_gTipoComprobante.Entities.Comprobante.ToString())
+                Dim TableName As String = MaestraBAL.GetHeaderTableName(CLS_gTipoComprobante.Entities.Comprobante.ToString())
 
                 Dim dtAlter As DataTable = Nothing
 

@@ -5,6 +5,10 @@ Namespace Business
     ''' </summary>
     Public Class CLS_gTipoComprobante
         Public Const BookName As String = "gTipoComprobante"
+        ''' <summary>The entities whose books Guardata's installer refers to by name.</summary>
+        Public Enum Entities
+            Comprobante
+        End Enum
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
             Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Tipos de comprobante")

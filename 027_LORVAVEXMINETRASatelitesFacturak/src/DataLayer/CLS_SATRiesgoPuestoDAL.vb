@@ -17,7 +17,10 @@ Public Class CLS_SATRiesgoPuestoDAL
 
     Property ConnectionString As String
     Private TABLA_SAT As String = p("c2F0X2Nfcmllc2dvX3B1ZXN0bw==")
-    Protected Shared Function p(ByVal Text As String) As String : Return Text : End Function
+    ''' <summary>The hidden table name as written (not decoded): the payroll catalogue's jobs fail for want of it (README).</summary>
+    Protected Shared Function p(ByVal Text As String) As String
+        Return Text
+    End Function
 
     Sub New()
         If [GLOBAL].CONFIG IsNot Nothing Then

@@ -18,7 +18,10 @@ Public Class CLS_SATTipoContratoDAL
     Private _ConnectionString As String
 
     Private TABLA_SAT As String = p("c2F0X2NfdGlwb19jb250cmF0bw==")
-    Protected Shared Function p(ByVal Text As String) As String : Return Text : End Function
+    ''' <summary>The hidden table name as written (not decoded): the payroll catalogue's jobs fail for want of it (README).</summary>
+    Protected Shared Function p(ByVal Text As String) As String
+        Return Text
+    End Function
 
     Public Property ConnectionString As String
         Get

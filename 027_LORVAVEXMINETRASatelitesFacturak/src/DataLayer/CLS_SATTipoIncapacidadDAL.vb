@@ -16,7 +16,10 @@ Public Class CLS_SATTipoIncapacidadDAL
     Private Const SQL_UIT As String = "SQL_UIT"
     Private _ConnectionString As String
     Private TABLA_SAT As String = p("c2F0X2NfdGlwb19pbmNhcGFjaWRhZA==")
-    Protected Shared Function p(ByVal Text As String) As String : Return Text : End Function
+    ''' <summary>The hidden table name as written (not decoded): the payroll catalogue's jobs fail for want of it (README).</summary>
+    Protected Shared Function p(ByVal Text As String) As String
+        Return Text
+    End Function
     Public Property ConnectionString As String
         Get
             Return Me._ConnectionString

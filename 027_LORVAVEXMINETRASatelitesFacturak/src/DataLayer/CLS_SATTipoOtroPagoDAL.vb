@@ -16,7 +16,10 @@ Public Class CLS_SATTipoOtroPagoDAL
     Private Const SQL_UIT As String = "SQL_UIT"
 
     Private TABLA_SAT As String = p("c2F0X2NfdGlwb19vdHJvX3BhZ28=")
-    Protected Shared Function p(ByVal Text As String) As String : Return Text : End Function
+    ''' <summary>The hidden table name as written (not decoded): the payroll catalogue's jobs fail for want of it (README).</summary>
+    Protected Shared Function p(ByVal Text As String) As String
+        Return Text
+    End Function
 
     Private _ConnectionString As String
     Public Property ConnectionString As String

@@ -193,6 +193,8 @@ Namespace eBook.BusinessLayer
 
         Public NotInheritable Class Fields
             Public Const idGuardata As String = "idGuardata"
+            Public Const CFDI_Id As String = "CFDI_Id"
+            Public Const IdBookReference As String = "IdBookReference"
         End Class
 
         Public NotInheritable Class OriginalTypes
