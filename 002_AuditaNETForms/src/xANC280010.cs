@@ -19,8 +19,7 @@ using LORVAVEX.MINETRA.WinForms.Common.Classes;
 using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Classes;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.Utility;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -1714,7 +1713,7 @@ namespace AuditaNET.Forms
             this.PrintPreviewbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
             this.SeleccionarSINFbarButtonItem = new DevExpress.XtraBars.BarButtonItem();
             this.Largeimage = new DevExpress.Utils.ImageCollection();
-            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::AuditaNET.Forms.WaitForm1), true, true);
+            this.splashScreenManager1 = new DevExpress.XtraSplashScreen.SplashScreenManager(this, typeof(global::LORVAVEX.MINETRA.WinForms.WaitForm1), true, true);
             this.OrigenlabelControl = new DevExpress.XtraEditors.LabelControl();
             this.SearchSimpleButton = new DevExpress.XtraEditors.SimpleButton();
             ((System.ComponentModel.ISupportInitialize)(this.RibbonControl)).BeginInit();

@@ -117,7 +117,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                         Throw New Exception(Global.ResourceStrings.a(-1354080765))
                     End If
 
-                    If Not lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionEnProceso Then
+                    If Not lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                         Throw New Exception(Global.ResourceStrings.a(-1354084112))
                     End If
 
@@ -159,8 +159,8 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
                     ' Notifications go out only when the re-read status is a rejection, either by
                     ' the issuer or by the PAC.
-                    If lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionRechazadaPorEmisor _
-                    OrElse lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionRechazadaPorPAC Then
+                    If lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.SolicitudRechazada _
+                    OrElse lObjCancelacionInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.RechazoCancelacion Then
 
                         Try
 
@@ -320,13 +320,13 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             lSsManager.SetWaitFormDescription(Global.ResourceStrings.a(-1354088393))
 
 
-            Dim lShToGroupByClmComentarios As DataTable = TryCast(vT56a().DataSource, DataTable)
+            Dim lShToGroupByClmComentarios As DataTable = TryCast(GridControl1.DataSource, DataTable)
 
             If Not lShToGroupByClmComentarios Is Nothing AndAlso lShToGroupByClmComentarios.Rows.Count > 0 Then
                 Dim lInRowIndexLimit As Integer = lShToGroupByClmComentarios.Rows.Count - 1
                 For lInRowIndex As Integer = 0 To lInRowIndexLimit
 
-                    If Not vT56b().IsGroupRow(lInRowIndex) Then
+                    If Not GridView1.IsGroupRow(lInRowIndex) Then
                         ' Rows with a null value in this column are skipped.
                         If lShToGroupByClmComentarios.Rows(lInRowIndex)(Global.ResourceStrings.a(-1354072605)) IsNot DBNull.Value Then
 
@@ -343,12 +343,12 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                 'Si la solicitud de cancelación no tiene más de 72 horas
                                 If DateDiff(DateInterval.Hour, lDtFechaPolizadoStart, Date.Now) <= 72 Then
                                     'Obtenemos la información de facturak
-                                    Dim lStrTypeOfCancelNameCol As String = CStr(lShToGroupByClmComentarios.Rows(lInRowIndex).Item(If(ko() = CLS_FacturasCancelacion_Info.eTipoCancelacion.Receptor,
+                                    Dim lStrTypeOfCancelNameCol As String = CStr(lShToGroupByClmComentarios.Rows(lInRowIndex).Item(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
                                                                                  Global.ResourceStrings.a(-1354072793),
                                                                                  Global.ResourceStrings.a(-1354072725))))
                                     ActivateProjectByRfc(lStrTypeOfCancelNameCol)
                                     'Obtenemos el BAL del Entity Object
-                                    Dim lBalFacturaElectronica As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL
+                                    Dim lBalFacturaElectronica As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
                                     Dim lBalComprobante As New CLS_ComprobanteBAL
 
                                     Dim lGeneralConfigInfo As CLS_GeneralConfigInfo = lBalFacturaElectronica.LoadGeneralConfiguracion()
@@ -359,7 +359,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                     ' Requests that are already resolved, or not found, are
                                     ' skipped without a message.
                                     If Not lObjComprobanteInfo Is Nothing AndAlso
-                                    lObjComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.CancelacionEnProceso Then
+                                    lObjComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                         lSsManager.SetWaitFormCaption(Global.ResourceStrings.a(-1354088423))
                                         lSsManager.SetWaitFormDescription(Global.ResourceStrings.a(-1354081268))
 
@@ -404,7 +404,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
                 ' The grid is reloaded once after all rows so accepted requests show their new
                 ' status.
-                vT56a().DataSource = GetCancelationTable(False)
+                GridControl1.DataSource = GetCancelationTable(False)
 
             End If
 

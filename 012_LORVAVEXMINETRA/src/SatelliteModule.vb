@@ -196,7 +196,7 @@ Friend Module SatelliteModule
                             If MOD_Funciones.GetSatelliteAlert(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, "Satelital AuditaNET") Is Nothing Then
                                 Dim AuditaBAL As New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL()
                                 AuditaBAL.gMaestraDAL = New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CLS_gMaestraSAT_DAL()
-                                Dim gMaestra As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo = AuditaBAL.GetEntityObjectByUUID(UUID, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                                Dim gMaestra As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo = AuditaBAL.GetEntityObjectByUUID(UUID, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
                                 If Not gMaestra Is Nothing Then
 
                                     Dim oReportBAL = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL()
@@ -560,6 +560,35 @@ Friend Module SatelliteModule
         Catch ex As Exception
             Throw New Exception(String.Format("Error al tratar de ver el comprobante: {0}", ex.Message))
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The columns of the cancellation requests' grid that the response window reads (the fields of
+    ''' the FacturasCancelacion book), each with its column name as its description.
+    ''' </summary>
+    Public Enum CampoGenericoComprobantesporCancelarCampos
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.RFCEmisor)> RFCEmisor
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.UUID)> UUID
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.FolioNumber)> Folio
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.EmailEmisor)> EmailEmisor
+    End Enum
+
+    ''' <summary>The same columns of the received vouchers' requests.</summary>
+    Public Enum CampoGenericoComprobantesporRecibirCampos
+        <System.ComponentModel.Description(Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.FieldNames.RFCEmisor)> RFCEmisor
+    End Enum
+
+    ''' <summary>The grid's column name of a field: its description.</summary>
+    Public Function CampoGenericoComprobantesporCancelarPropiedades(ByVal Campo As CampoGenericoComprobantesporCancelarCampos, ByVal Descripcion As String) As String
+        Return Descripcion
+    End Function
+
+    ''' <summary>The text of an enumeration value's Description attribute, or its name when it has none.</summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function GetDescription(ByVal Value As [Enum]) As String
+        Dim Field As Reflection.FieldInfo = Value.GetType().GetField(Value.ToString())
+        Dim Attribute As System.ComponentModel.DescriptionAttribute = If(Field Is Nothing, Nothing, CType(System.Attribute.GetCustomAttribute(Field, GetType(System.ComponentModel.DescriptionAttribute)), System.ComponentModel.DescriptionAttribute))
+        Return If(Attribute Is Nothing, Value.ToString(), Attribute.Description)
     End Function
 
 End Module

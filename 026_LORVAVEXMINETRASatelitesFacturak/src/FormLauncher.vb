@@ -414,7 +414,7 @@ Partial Module FormLauncher
         Dim frm As Object
         ' Only CFDI33 selects xFEC240012. Every other version value, including any added later,
         ' falls through to xFEC240011.
-        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
+        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_3_3_CFDI_PAC_2017 Then
             frm = New xFEC240012()
         Else
             frm = New xFEC240011()
@@ -462,7 +462,7 @@ Partial Module FormLauncher
         Dim frm As Object
         ' This matches OpenCfdInvoiceForm except that CFDI33 opens xFEC260010 here. Any other
         ' version still gets xFEC240011.
-        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
+        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_3_3_CFDI_PAC_2017 Then
             frm = New xFEC260010()
         Else
             frm = New xFEC240011()

@@ -4,6 +4,7 @@ namespace SpreadsheetGear
     public interface IFont
     {
         bool Bold { get; set; }
+        double Size { get; set; }
     }
 
     internal sealed class Font : IFont
@@ -16,6 +17,12 @@ namespace SpreadsheetGear
         {
             get => range.Bold;
             set => range.Bold = value;
+        }
+
+        public double Size
+        {
+            get => range.FontSize;
+            set => range.FontSize = value;
         }
     }
 }

@@ -13,6 +13,8 @@ namespace SpreadsheetGear
         void CopyFromDataTable(DataTable dataTable, Data.SetDataFlags flags);
         /// <summary>The font of the range's cells (its boldness is written with the sheet).</summary>
         IFont Font { get; }
+        /// <summary>The fill of the range's cells (its colour is written with the sheet).</summary>
+        IInterior Interior { get; }
         /// <summary>The whole columns the range spans.</summary>
         IRange EntireColumn { get; }
         /// <summary>The number format of the range's cells, written with the sheet.</summary>

@@ -38,13 +38,18 @@ namespace SpreadsheetGear
         public void CopyFromDataTable(DataTable dataTable, Data.SetDataFlags flags)
         {
             bool allText = (flags & Data.SetDataFlags.AllText) != 0;
-            for (int c = 0; c < dataTable.Columns.Count; c++)
-                sheet.Set(top, left + c, dataTable.Columns[c].ColumnName);
+            int first = top;
+            if ((flags & Data.SetDataFlags.NoColumnHeaders) == 0)
+            {
+                for (int c = 0; c < dataTable.Columns.Count; c++)
+                    sheet.Set(top, left + c, dataTable.Columns[c].ColumnName);
+                first++;
+            }
             for (int r = 0; r < dataTable.Rows.Count; r++)
                 for (int c = 0; c < dataTable.Columns.Count; c++)
                 {
                     var value = dataTable.Rows[r][c];
-                    sheet.Set(top + r + 1, left + c, value == DBNull.Value ? null : allText ? Convert.ToString(value) : value);
+                    sheet.Set(first + r, left + c, value == DBNull.Value ? null : allText ? Convert.ToString(value) : value);
                 }
         }
 
@@ -64,6 +69,20 @@ namespace SpreadsheetGear
         {
             get => sheet.Bold.Contains(Key);
             set { if (value) sheet.Bold.Add(Key); else sheet.Bold.Remove(Key); }
+        }
+
+        internal double FontSize
+        {
+            get => sheet.FontSizes.TryGetValue(Key, out var size) ? size : 11;
+            set => sheet.FontSizes[Key] = value;
+        }
+
+        public IInterior Interior => new Interior(this);
+
+        internal System.Drawing.Color Fill
+        {
+            get => sheet.Fills.TryGetValue(Key, out var color) ? color : System.Drawing.Color.Empty;
+            set => sheet.Fills[Key] = value;
         }
 
         public void AutoFit()

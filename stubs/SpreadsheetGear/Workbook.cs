@@ -42,6 +42,10 @@ namespace SpreadsheetGear
                         target.Range(range.Item1, range.Item2, range.Item3, range.Item4).Style.Font.Bold = true;
                     foreach (var format in sheet.Formats)
                         target.Range(format.Key.Item1, format.Key.Item2, format.Key.Item3, format.Key.Item4).Style.NumberFormat.Format = format.Value;
+                    foreach (var size in sheet.FontSizes)
+                        target.Range(size.Key.Item1, size.Key.Item2, size.Key.Item3, size.Key.Item4).Style.Font.FontSize = size.Value;
+                    foreach (var fill in sheet.Fills)
+                        target.Range(fill.Key.Item1, fill.Key.Item2, fill.Key.Item3, fill.Key.Item4).Style.Fill.BackgroundColor = XLColor.FromColor(fill.Value);
                     foreach (var column in sheet.AutoFitColumns)
                         target.Column(column).AdjustToContents();
                 }

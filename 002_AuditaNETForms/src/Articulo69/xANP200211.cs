@@ -14,21 +14,13 @@ using DevExpress.XtraRichEdit;
 using DevExpress.XtraSplashScreen;
 using DevExpress.XtraTab;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.ExceptionHandle;
-using LORVAVEX.MINETRA.CoreFoundation.Resources;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Exceptions;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Extentions;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Winforms.AuditaNet.AppCode;
-using LORVAVEX.MINETRA.Satelites.Guardata.WinForms;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
-using LORVAVEX.EVRERA.Gateaway.WinforForms.Exploradores.CLASS;
-using LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.WinForms.Tools;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -63,9 +55,6 @@ namespace AuditaNET.Forms.Articulo69
         /// article is checked, which origin filter is selected first, and whether verification
         /// starts by itself.
         /// </summary>
-        public enum ArticleType { Articulo69, Articulo69B }
-        public enum OriginType { General, Individual }
-        public enum AutoStart { No, Yes }
 
         public ArticleType CurrentArticle { get; set; }
         public AutoStart AutoVerify { get; set; }
@@ -94,7 +83,6 @@ namespace AuditaNET.Forms.Articulo69
         private int Total_Encontrado = 0;
         private bool VerificacionFinalizada = false;
 
-        private IContainer components;
         private BarButtonItem barButtonItem6;
         internal ImageCollection LargeImageCollection;
         private RibbonPage PrincipalRibbonPage;

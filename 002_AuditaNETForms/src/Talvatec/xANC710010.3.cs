@@ -12,16 +12,14 @@ using System.Linq;
 // Base
 using LORVAVEX.EVRERA;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.DataAccess.SQLBuilder;
 
 // BackgroundTask
 using LORVAVEX.EVRERA.BackgroundTask;
 // Sat
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Entities;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes;
 
 using DevExpress.Utils.Menu;

@@ -24,7 +24,7 @@ Partial Public Class CLS_IoXMLBAL
     ''' digital stamp. Returns True for a payroll receipt and False after rewriting CFDXML; null
     ''' input or empty XML throws, wrapped with a prefixed message.
     ''' </summary>
-    Public Function RemoveComplementosNode(ByRef ComprobanteInfo As EntityObjects.CLS_ComprobanteInfo) As Boolean
+    Public Function RemoveComplementosNode(ByRef ComprobanteInfo As Facturak.CLS_ComprobanteInfo) As Boolean
         Try
             If ComprobanteInfo IsNot Nothing AndAlso Not String.IsNullOrEmpty(ComprobanteInfo.CFDXML) Then
                 Dim XmlDoc As New XmlDocument()
@@ -92,7 +92,7 @@ Partial Public Class CLS_IoXMLBAL
     Public Overridable Function GetUUID(ByVal FilePath As String) As String
         Dim UUID As String = String.Empty
         Try
-            Dim Comprobante As New EntityObjects.CLS_ComprobanteInfo()
+            Dim Comprobante As New Facturak.CLS_ComprobanteInfo()
             ' Restores ü and Ü that appear as two-character sequences in the file text.
             Comprobante.CFDXML = ReadTextFile(FilePath, Nothing).Replace("Ã¼", "ü").Replace("Ãœ", "Ü")
             RemoveAddendaNode(Comprobante)

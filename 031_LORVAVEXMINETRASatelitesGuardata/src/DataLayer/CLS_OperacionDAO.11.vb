@@ -9,7 +9,6 @@ Namespace DataLayer
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    Public Shared ReadOnly Property BookName As String
 
 	''' <summary>
 	''' Loads one operation header from the header table of the series book, then loads its detail
@@ -82,16 +81,16 @@ Partial Public Class CLS_OperacionDAO
                     OperacionResultado.Receptor.RFC = IIf(Not IsDBNull(RowResult("RFC")), RowResult("RFC").ToString, " ")
                     OperacionResultado.Receptor.NombreComercial = IIf(Not IsDBNull(RowResult("NombreComercial")), RowResult("NombreComercial").ToString, " ")
                     OperacionResultado.Receptor.RazonSocial = IIf(Not IsDBNull(RowResult("RazonSocial")), RowResult("RazonSocial").ToString, " ")
-                    OperacionResultado.Receptor.Calle = IIf(Not IsDBNull(RowResult("Calle")), RowResult("Calle").ToString, " ")
-                    OperacionResultado.Receptor.NoExterior = IIf(Not IsDBNull(RowResult("noExterior")), RowResult("noExterior").ToString, " ")
-                    OperacionResultado.Receptor.NoInterior = IIf(Not IsDBNull(RowResult("noInterior")), RowResult("noInterior").ToString, " ")
-                    OperacionResultado.Receptor.Referencia = IIf(Not IsDBNull(RowResult("Referencia")), RowResult("Referencia").ToString, " ")
-                    OperacionResultado.Receptor.Colonia = IIf(Not IsDBNull(RowResult("Colonia")), RowResult("Colonia").ToString, " ")
-                    OperacionResultado.Receptor.Localidad = IIf(Not IsDBNull(RowResult("Localidad")), RowResult("Localidad").ToString, " ")
-                    OperacionResultado.Receptor.Municipio = IIf(Not IsDBNull(RowResult("Municipio")), RowResult("Municipio").ToString, " ")
-                    OperacionResultado.Receptor.Estado = IIf(Not IsDBNull(RowResult("Estado")), RowResult("Estado").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.Calle = IIf(Not IsDBNull(RowResult("Calle")), RowResult("Calle").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.NoExterior = IIf(Not IsDBNull(RowResult("noExterior")), RowResult("noExterior").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.NoInterior = IIf(Not IsDBNull(RowResult("noInterior")), RowResult("noInterior").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.Referencia = IIf(Not IsDBNull(RowResult("Referencia")), RowResult("Referencia").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.Colonia = IIf(Not IsDBNull(RowResult("Colonia")), RowResult("Colonia").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.Localidad = IIf(Not IsDBNull(RowResult("Localidad")), RowResult("Localidad").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.Municipio = IIf(Not IsDBNull(RowResult("Municipio")), RowResult("Municipio").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.Estado = IIf(Not IsDBNull(RowResult("Estado")), RowResult("Estado").ToString, " ")
                     OperacionResultado.Receptor.Pais = IIf(Not IsDBNull(RowResult("Pais")), RowResult("Pais").ToString, " ")
-                    OperacionResultado.Receptor.CodigoPostal = IIf(Not IsDBNull(RowResult("CodigoPostal")), RowResult("CodigoPostal").ToString, " ")
+                    OperacionResultado.Receptor.DomicilioFical.CodigoPostal = IIf(Not IsDBNull(RowResult("CodigoPostal")), RowResult("CodigoPostal").ToString, " ")
                     OperacionResultado.Receptor.Email = IIf(Not IsDBNull(RowResult("Email")), RowResult("Email").ToString, "")
                     ' Missing amounts and rates default to 0, so totals are never left null.
                     OperacionResultado.Subtotal = IIf(Not IsDBNull(RowResult("TOT_importe")), RowResult("TOT_importe"), 0)

@@ -8,7 +8,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 
 Namespace DataLayer
 Partial Public Class CLS_OperacionDAO
-    Inherits DataLayer.CLS_BaseDataObject
+    Inherits Facturak.CLS_BaseDataObject
 
 #Region "Metodo Add para PPD"
     ''' <summary>
@@ -17,7 +17,7 @@ Partial Public Class CLS_OperacionDAO
     ''' and Detalle are all read without null checks, so each of them must be set. If Detalle is
     ''' empty, only the header is sent.
     ''' </summary>
-    Public Overridable Function Insert(ByVal OperacionInfo As EntityObjects.CLS_OperacionInfo) As Integer
+    Public Overridable Function Insert(ByVal OperacionInfo As Facturak.CLS_OperacionInfo) As Integer
         Try
             Dim pYear As String = OperacionInfo.FechaFactura.Year.ToString
             ' The month is padded to two digits, so month 3 becomes "03" and month 11 stays "11".
@@ -37,16 +37,16 @@ Partial Public Class CLS_OperacionDAO
                 wOperaciones.Add(New CLS_FieldValues("RFC", .Receptor.RFC))
                 wOperaciones.Add(New CLS_FieldValues("NombreComercial", .Receptor.NombreComercial))
                 wOperaciones.Add(New CLS_FieldValues("RazonSocial", .Receptor.RazonSocial))
-                wOperaciones.Add(New CLS_FieldValues("Calle", .Receptor.Calle))
-                wOperaciones.Add(New CLS_FieldValues("NoExterior", .Receptor.NoExterior))
-                wOperaciones.Add(New CLS_FieldValues("NoInterior", .Receptor.NoInterior))
-                wOperaciones.Add(New CLS_FieldValues("Referencia", .Receptor.Referencia))
-                wOperaciones.Add(New CLS_FieldValues("Colonia", .Receptor.Colonia))
-                wOperaciones.Add(New CLS_FieldValues("Localidad", .Receptor.Localidad))
-                wOperaciones.Add(New CLS_FieldValues("Municipio", .Receptor.Municipio))
-                wOperaciones.Add(New CLS_FieldValues("Estado", .Receptor.Estado))
+                wOperaciones.Add(New CLS_FieldValues("Calle", .Receptor.DomicilioFical.Calle))
+                wOperaciones.Add(New CLS_FieldValues("NoExterior", .Receptor.DomicilioFical.NoExterior))
+                wOperaciones.Add(New CLS_FieldValues("NoInterior", .Receptor.DomicilioFical.NoInterior))
+                wOperaciones.Add(New CLS_FieldValues("Referencia", .Receptor.DomicilioFical.Referencia))
+                wOperaciones.Add(New CLS_FieldValues("Colonia", .Receptor.DomicilioFical.Colonia))
+                wOperaciones.Add(New CLS_FieldValues("Localidad", .Receptor.DomicilioFical.Localidad))
+                wOperaciones.Add(New CLS_FieldValues("Municipio", .Receptor.DomicilioFical.Municipio))
+                wOperaciones.Add(New CLS_FieldValues("Estado", .Receptor.DomicilioFical.Estado))
                 wOperaciones.Add(New CLS_FieldValues("Pais", .Receptor.Pais))
-                wOperaciones.Add(New CLS_FieldValues("CodigoPostal", .Receptor.CodigoPostal))
+                wOperaciones.Add(New CLS_FieldValues("CodigoPostal", .Receptor.DomicilioFical.CodigoPostal))
                 wOperaciones.Add(New CLS_FieldValues("Email", .Receptor.Email))
                 wOperaciones.Add(New CLS_FieldValues("CondicionesPago", .CondicionesPago))
                 wOperaciones.Add(New CLS_FieldValues("MetododePago", .MetodoPago))
@@ -114,8 +114,8 @@ Partial Public Class CLS_OperacionDAO
                 wOperaciones.Add(New CLS_FieldValues("ClaveCliente", .Receptor.ClaveCliente))
                 wOperaciones.Add(New CLS_FieldValues("EntregarANombre", .EntregarA.NombreComercial))
                 wOperaciones.Add(New CLS_FieldValues("EntregarARazonSocial", .EntregarA.RazonSocial))
-                wOperaciones.Add(New CLS_FieldValues("EntregarAColonia", .EntregarA.Colonia))
-                wOperaciones.Add(New CLS_FieldValues("EntregarAEstado", .EntregarA.Estado))
+                wOperaciones.Add(New CLS_FieldValues("EntregarAColonia", .EntregarA.DomicilioFical.Colonia))
+                wOperaciones.Add(New CLS_FieldValues("EntregarAEstado", .EntregarA.DomicilioFical.Estado))
                 wOperaciones.Add(New CLS_FieldValues("NumCtaPago", .NumCtaPago))
                 wOperaciones.Add(New CLS_FieldValues("FolioFiscalOrig", .FolioFiscalOriginal))
                 wOperaciones.Add(New CLS_FieldValues("SerieFolioFiscalOrig", .SerieFolioFiscalOriginal))
@@ -192,7 +192,7 @@ Partial Public Class CLS_OperacionDAO
             ' Each entry of fldValList becomes one detail row. The rows keep the order in which
             ' Detalle enumerates its items.
             Dim wDetalles As List(Of CLS_FieldValues)
-            For Each wDetInfo As EntityObjects.CLS_OperacionDetalleInfo In OperacionInfo.Detalle
+            For Each wDetInfo As Facturak.CLS_OperacionDetalleInfo In OperacionInfo.Detalle
 
                 ' A new list is created for every item because fldValList keeps a reference to
                 ' each list. Reusing one list would leave every row holding the last item's

@@ -7,7 +7,7 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
+using static LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.EVRERA.DataAccess;
 using System.Collections;
@@ -19,17 +19,9 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 {
-    public class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
+    public partial class CLS_gMaestraSAT_DAL : CLS_gMaestraDAL
     {
-        #region Variables Generales
-        string HeaderTableName;
-        #endregion
-     
         #region Métodos Públicos
-        public override string BookName
-        {
-            get { return "gMaestraSAT"; }
-        }
         public override CLS_gMaestraInfo.FieldNames FieldName
         {
             get { return new CLS_gMaestraSATFieldNames(); }
@@ -210,7 +202,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 if (gMaestraInfo != null)
                 {
                     List<CLS_FieldValues> fieldValues = new List<CLS_FieldValues>();
-                    fieldValues.Add(new CLS_FieldValues(FieldName.Observaciones1, gMaestraInfo.Observaciones1, FieldType.VARCHAR));
+                    fieldValues.Add(new CLS_FieldValues(FieldName.Observaciones1, gMaestraInfo.Observaciones1, FieldType.varchar));
                     CLS_MAESTRA _MAESTRA = new CLS_MAESTRA { ConnectionString = Conn };
                     HeaderTableName = _MAESTRA.GetHeaderTableName(BookName);
 

@@ -5,15 +5,11 @@ using System.Windows.Forms;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ProcnasaCFDData;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess;
-using LORVAVEX.MINETRA.Auditanet.Study.DataLayer;
-using ConnectorSATCore.SAT.Entities.SATControlProcesos;
 using ConnectorSATCore;
 using System.IO;
-using AuditaNET.Classes.CFDI.CFD;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 
 namespace AuditaNET.Classes
@@ -81,9 +77,6 @@ namespace AuditaNET.Classes
         Boolean ExpiredTime;
 
         int DataSetCounter;
-        double ProgressAmount;
-        double ProgressCounter;
-        double ProgressCounterBack;
 
         /// <summary>
         /// Chooses between overwrite and bulk import and runs it at construction. T of 0 selects

@@ -9,15 +9,11 @@ using System.Text;
 using System.Windows.Forms;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.Tools;
 using LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.AuditaNET;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
-using LORVAVEX.MINETRA.CoreFoundation.ScanFE.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.ScanFE.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
@@ -25,15 +21,11 @@ using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.DataAccess;
-using LORVAVEX.EVRERA.Exceptions;
 using static LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.Tools;
 using AuditaNET.Classes;
 using AuditaNET.Forms;
-using AuditaNET.Forms.cliente;
 using AuditaNET.Forms.SATProcess;
 using AuditaNET.Forms.SATWSProcess;
-using AuditaNET.Constants;
 using AuditaNET.Properties;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
 using System.Text.RegularExpressions;
@@ -44,7 +36,6 @@ namespace AuditaNET.Classes
 {
     public partial class CLS_MenuOptions : BaseMenuOptions
     {
-        LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash LoadingSplash;
 
         /// <summary>
         /// Satellite rule, shared by the sibling methods: a null or empty list, or "1", selects
@@ -738,10 +729,6 @@ namespace AuditaNET.Classes
         {
             performForm(new xANC110011());
         }
-
-        private static NamedPipeClientStream ClientStream;
-
-        public const string Server = "ConnectionServer";
 
         /// <summary>
         /// Runs headless under a parent process that owns the "ConnectionServer" named pipe.

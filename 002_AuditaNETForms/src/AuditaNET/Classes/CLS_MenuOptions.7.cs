@@ -9,20 +9,16 @@ using System.Net.Mail;
 using System.Net.Mime;
 using System.Text;
 using System.Web;
-using System.Windows;
 using System.Windows.Forms;
 
 using DevExpress.XtraEditors;
 using DevExpress.XtraSplashScreen;
 using LORVAVEX.MINETRA;
-using LORVAVEX.MINETRA.Core;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.Global;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.PHPScraper;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
@@ -33,21 +29,14 @@ using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.MINETRA.WinForms.eBook;
-using LORVAVEX.MINETRA.WinForms.Graphics;
 using LORVAVEX.EVRERA.Classes;
 using LORVAVEX.EVRERA.Controls;
 using LORVAVEX.EVRERA.EntityObjects;
-using LORVAVEX.EVRERA.Global;
 
 namespace AuditaNET.Classes
 {
     public partial class CLS_MenuOptions : BaseMenuOptions
     {
-        #region LoadingSplash
-
-		private CTRL_LoadingSplash LoadingSplash;
-
-		#endregion
 
         /// <summary>
 		/// Se encarga de ejecutar el comando para poder encontrar los UUIDs de los documentos emitidos y recibidos
@@ -653,7 +642,7 @@ namespace AuditaNET.Classes
 		}
 
 		public void PerformVisorFacturasIngreso() {
-			using (AuditaNET.Forms.xANC710010 frmVIsorFacturasIngreso = new AuditaNET.Forms.xANC710010()) {
+			using (AuditaNET.Forms.Talvatec.xANC710010 frmVIsorFacturasIngreso = new AuditaNET.Forms.Talvatec.xANC710010()) {
 				frmVIsorFacturasIngreso.ShowDialog();
 			}
 		}

@@ -209,6 +209,16 @@ Partial Public Class CLS_ImportCFDBAL
 
 #Region "OBTENER CERTIFICADO DE BASE64"
 
+    ''' <summary>The issuer's certificate (Base64) by its number, as the SAT publishes it.</summary>
+    Private Function GetSelloDigital(ByVal noCertificado As String) As String
+        Return ObtenerCertificadoBase64(noCertificado)
+    End Function
+
+    ''' <summary>A seal or certificate (Base64) without the line breaks it was read with.</summary>
+    Private Function GetSelloDigitaltrimCR(ByVal Sello As String) As String
+        Return Sello.Replace(vbCr, String.Empty).Replace(vbLf, String.Empty).Trim
+    End Function
+
     Private Function ObtenerCertificadoBase64(ByVal noCertificado As String) As String
 
         Try

@@ -19,6 +19,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Interno = 6
             Report = 7
             View = 8
+            ''' <summary>A subset over a book's template view (its header fields as columns).</summary>
+            BookTemplateView = 9
         End Enum
 
         ''' <summary>Whether a file is generated from the subset.</summary>

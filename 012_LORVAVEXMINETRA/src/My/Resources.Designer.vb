@@ -1,0 +1,116 @@
+Namespace My.Resources
+
+    ''' <summary>
+    ''' CancelaNET's messages and the names its options and grids read (Resources.resx), and the
+    ''' buttons' images (blank placeholders).
+    ''' </summary>
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
+    Friend Module Resources
+
+        Friend ReadOnly Property ResourceManager As New Global.System.Resources.ResourceManager("LORVAVEX.MINETRA.Resources", GetType(Resources).Assembly)
+        ''' <summary>The same resources, as the windows' code reads its messages by name (I.AppResMsg).</summary>
+        Friend ReadOnly Property AppResMsg As Global.System.Resources.ResourceManager
+            Get
+                Return ResourceManager
+            End Get
+        End Property
+
+        Friend Property Culture As Global.System.Globalization.CultureInfo
+
+        Friend ReadOnly Property Add_256 As System.Drawing.Bitmap = CType(ResourceManager.GetObject("Add_256", Culture), System.Drawing.Bitmap)
+        Friend ReadOnly Property ApplyImage As System.Drawing.Bitmap = CType(ResourceManager.GetObject("ApplyImage", Culture), System.Drawing.Bitmap)
+        Friend ReadOnly Property Delete_256 As System.Drawing.Bitmap = CType(ResourceManager.GetObject("Delete_256", Culture), System.Drawing.Bitmap)
+        Friend ReadOnly Property SendImage As System.Drawing.Bitmap = CType(ResourceManager.GetObject("SendImage", Culture), System.Drawing.Bitmap)
+        Friend ReadOnly Property ACEPTAR_CANCELACION_ASK As String = ResourceManager.GetString("ACEPTAR_CANCELACION_ASK", Culture)
+        Friend ReadOnly Property ACEPTAR_CANCELACION_CAPTION As String = ResourceManager.GetString("ACEPTAR_CANCELACION_CAPTION", Culture)
+        Friend ReadOnly Property ACEPTAR_CANCELACION_EXCEPTION As String = ResourceManager.GetString("ACEPTAR_CANCELACION_EXCEPTION", Culture)
+        Friend ReadOnly Property CANCELACIONCHK_RevisionThreadOK As String = ResourceManager.GetString("CANCELACIONCHK_RevisionThreadOK", Culture)
+        Friend ReadOnly Property CANCELACIONCHK_SOLICITUD_CANCELA_EXCEPTION As String = ResourceManager.GetString("CANCELACIONCHK_SOLICITUD_CANCELA_EXCEPTION", Culture)
+        Friend ReadOnly Property CANCELACION_BOOK_CODE As String = ResourceManager.GetString("CANCELACION_BOOK_CODE", Culture)
+        Friend ReadOnly Property CANCELACION_ESTATUS_INVALIDO As String = ResourceManager.GetString("CANCELACION_ESTATUS_INVALIDO", Culture)
+        Friend ReadOnly Property CANCELACION_FORM_EXCEPTION As String = ResourceManager.GetString("CANCELACION_FORM_EXCEPTION", Culture)
+        Friend ReadOnly Property CANCELACION_MAIN_EXCEPTION As String = ResourceManager.GetString("CANCELACION_MAIN_EXCEPTION", Culture)
+        Friend ReadOnly Property CANCELACION_MODO_AUTOMATICO As String = ResourceManager.GetString("CANCELACION_MODO_AUTOMATICO", Culture)
+        Friend ReadOnly Property CANCELACION_NO_ENCONTRADA As String = ResourceManager.GetString("CANCELACION_NO_ENCONTRADA", Culture)
+        Friend ReadOnly Property CANCELACION_RESPUESTA_OK As String = ResourceManager.GetString("CANCELACION_RESPUESTA_OK", Culture)
+        Friend ReadOnly Property CANCELACION_SIN_RFC_EMISOR As String = ResourceManager.GetString("CANCELACION_SIN_RFC_EMISOR", Culture)
+        Friend ReadOnly Property CANCELA_REVISION_EST_CFDI_ASK As String = ResourceManager.GetString("CANCELA_REVISION_EST_CFDI_ASK", Culture)
+        Friend ReadOnly Property CANCELA_REVISION_EST_CFDI_CAPTION As String = ResourceManager.GetString("CANCELA_REVISION_EST_CFDI_CAPTION", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_DESCRIPTION As String = ResourceManager.GetString("CFDI_ESTATUS_DESCRIPTION", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_EXCEPTION As String = ResourceManager.GetString("CFDI_ESTATUS_EXCEPTION", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_NO_INFO As String = ResourceManager.GetString("CFDI_ESTATUS_NO_INFO", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_PROGRESS As String = ResourceManager.GetString("CFDI_ESTATUS_PROGRESS", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_RESULT As String = ResourceManager.GetString("CFDI_ESTATUS_RESULT", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_SHOW As String = ResourceManager.GetString("CFDI_ESTATUS_SHOW", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_TOTAL_NUMERICO As String = ResourceManager.GetString("CFDI_ESTATUS_TOTAL_NUMERICO", Culture)
+        Friend ReadOnly Property CFDI_ESTATUS_WAIT_CAPTION As String = ResourceManager.GetString("CFDI_ESTATUS_WAIT_CAPTION", Culture)
+        Friend ReadOnly Property CMD_ERROR_MESSAGE As String = ResourceManager.GetString("CMD_ERROR_MESSAGE", Culture)
+        Friend ReadOnly Property CONFIGURACION_EXCEPTION As String = ResourceManager.GetString("CONFIGURACION_EXCEPTION", Culture)
+        Friend ReadOnly Property DEFAULT_CLIENT_RFC As String = ResourceManager.GetString("DEFAULT_CLIENT_RFC", Culture)
+        Friend ReadOnly Property DETALLE_CANCELACION_EXCEPTION As String = ResourceManager.GetString("DETALLE_CANCELACION_EXCEPTION", Culture)
+        Friend ReadOnly Property DETALLE_EXCEPTION As String = ResourceManager.GetString("DETALLE_EXCEPTION", Culture)
+        Friend ReadOnly Property ESTATUS_EXCEPTION As String = ResourceManager.GetString("ESTATUS_EXCEPTION", Culture)
+        Friend ReadOnly Property INDICE_CAPTION As String = ResourceManager.GetString("INDICE_CAPTION", Culture)
+        Friend ReadOnly Property INDICE_EXCEPTION As String = ResourceManager.GetString("INDICE_EXCEPTION", Culture)
+        Friend ReadOnly Property INDICE_PARAMETRO_REQUERIDO As String = ResourceManager.GetString("INDICE_PARAMETRO_REQUERIDO", Culture)
+        Friend ReadOnly Property MESSAGE_CAPTION As String = ResourceManager.GetString("MESSAGE_CAPTION", Culture)
+        Friend ReadOnly Property ME_OPTION_ID As String = ResourceManager.GetString("ME_OPTION_ID", Culture)
+        Friend ReadOnly Property ME_OPTION_PARAMETERS_ID As String = ResourceManager.GetString("ME_OPTION_PARAMETERS_ID", Culture)
+        Friend ReadOnly Property MsgCorreoCancelacionAceptada As String = ResourceManager.GetString("MsgCorreoCancelacionAceptada", Culture)
+        Friend ReadOnly Property MsgCorreoCancelacionRechazada As String = ResourceManager.GetString("MsgCorreoCancelacionRechazada", Culture)
+        Friend ReadOnly Property MsgCorreoCancelacionRechazada2 As String = ResourceManager.GetString("MsgCorreoCancelacionRechazada2", Culture)
+        Friend ReadOnly Property MsgProcessError As String = ResourceManager.GetString("MsgProcessError", Culture)
+        Friend ReadOnly Property MsgProcessFinishedOK As String = ResourceManager.GetString("MsgProcessFinishedOK", Culture)
+        Friend ReadOnly Property PARAMETROS_CANCELACION_REQUERIDOS As String = ResourceManager.GetString("PARAMETROS_CANCELACION_REQUERIDOS", Culture)
+        Friend ReadOnly Property PARAMETRO_PROYECTO_NUMERICO As String = ResourceManager.GetString("PARAMETRO_PROYECTO_NUMERICO", Culture)
+        Friend ReadOnly Property PARAMETRO_PROYECTO_REQUERIDO As String = ResourceManager.GetString("PARAMETRO_PROYECTO_REQUERIDO", Culture)
+        Friend ReadOnly Property PB_FACTURAS_1 As String = ResourceManager.GetString("PB_FACTURAS_1", Culture)
+        Friend ReadOnly Property PC_FACTURAS_EMAIL As String = ResourceManager.GetString("PC_FACTURAS_EMAIL", Culture)
+        Friend ReadOnly Property PC_FACTURAS_ENVIAR_RESPUESTA_NO_OK As String = ResourceManager.GetString("PC_FACTURAS_ENVIAR_RESPUESTA_NO_OK", Culture)
+        Friend ReadOnly Property PC_FACTURAS_ENVIAR_RESPUESTA_OK As String = ResourceManager.GetString("PC_FACTURAS_ENVIAR_RESPUESTA_OK", Culture)
+        Friend ReadOnly Property PROJECT_DB_CONNECTION_FAIL As String = ResourceManager.GetString("PROJECT_DB_CONNECTION_FAIL", Culture)
+        Friend ReadOnly Property PROJECT_ID_PATTERN As String = ResourceManager.GetString("PROJECT_ID_PATTERN", Culture)
+        Friend ReadOnly Property PROJECT_LOAD_EXCEPTION As String = ResourceManager.GetString("PROJECT_LOAD_EXCEPTION", Culture)
+        Friend ReadOnly Property PROJECT_NOT_FOUND As String = ResourceManager.GetString("PROJECT_NOT_FOUND", Culture)
+        Friend ReadOnly Property PROJECT_PARAMETER_MARKER As String = ResourceManager.GetString("PROJECT_PARAMETER_MARKER", Culture)
+        Friend ReadOnly Property PV_CANCEL_CHK_PARAMETERARRAY As String = ResourceManager.GetString("PV_CANCEL_CHK_PARAMETERARRAY", Culture)
+        Friend ReadOnly Property RECHAZAR_CANCELACION_ASK As String = ResourceManager.GetString("RECHAZAR_CANCELACION_ASK", Culture)
+        Friend ReadOnly Property RECHAZAR_CANCELACION_CAPTION As String = ResourceManager.GetString("RECHAZAR_CANCELACION_CAPTION", Culture)
+        Friend ReadOnly Property RECHAZAR_CANCELACION_EXCEPTION As String = ResourceManager.GetString("RECHAZAR_CANCELACION_EXCEPTION", Culture)
+        Friend ReadOnly Property RESPUESTAS_PENDIENTES_EXCEPTION As String = ResourceManager.GetString("RESPUESTAS_PENDIENTES_EXCEPTION", Culture)
+        Friend ReadOnly Property SATELITE_ACUSE_EXCEPTION As String = ResourceManager.GetString("SATELITE_ACUSE_EXCEPTION", Culture)
+        Friend ReadOnly Property SATELITE_DOCUMENTO_EXCEPTION As String = ResourceManager.GetString("SATELITE_DOCUMENTO_EXCEPTION", Culture)
+        Friend ReadOnly Property SATELITE_PARAMETROS_REQUERIDOS As String = ResourceManager.GetString("SATELITE_PARAMETROS_REQUERIDOS", Culture)
+        Friend ReadOnly Property SATELITE_SEPARADOR_LISTA As String = ResourceManager.GetString("SATELITE_SEPARADOR_LISTA", Culture)
+        Friend ReadOnly Property SATELITE_SEPARADOR_PAR As String = ResourceManager.GetString("SATELITE_SEPARADOR_PAR", Culture)
+        Friend ReadOnly Property SATELITE_XML_EXCEPTION As String = ResourceManager.GetString("SATELITE_XML_EXCEPTION", Culture)
+        Friend ReadOnly Property SECUNDARIO_EXCEPTION As String = ResourceManager.GetString("SECUNDARIO_EXCEPTION", Culture)
+        Friend ReadOnly Property SETTINGS_EXCEPTION As String = ResourceManager.GetString("SETTINGS_EXCEPTION", Culture)
+        Friend ReadOnly Property TXT_ActualizandoEstadoCancelaSat As String = ResourceManager.GetString("TXT_ActualizandoEstadoCancelaSat", Culture)
+        Friend ReadOnly Property TXT_ConfirmarConsulta As String = ResourceManager.GetString("TXT_ConfirmarConsulta", Culture)
+        Friend ReadOnly Property TXT_DesealConsultarEstadoUUIDs As String = ResourceManager.GetString("TXT_DesealConsultarEstadoUUIDs", Culture)
+        Friend ReadOnly Property TXT_DesealGuardarEmision As String = ResourceManager.GetString("TXT_DesealGuardarEmision", Culture)
+        Friend ReadOnly Property TXT_ErrorDeValidacion As String = ResourceManager.GetString("TXT_ErrorDeValidacion", Culture)
+        Friend ReadOnly Property TXT_GuardarDocSAT As String = ResourceManager.GetString("TXT_GuardarDocSAT", Culture)
+        Friend ReadOnly Property TXT_ImposibleGuardarDocImputados As String = ResourceManager.GetString("TXT_ImposibleGuardarDocImputados", Culture)
+        Friend ReadOnly Property TXT_InicializarPantalla As String = ResourceManager.GetString("TXT_InicializarPantalla", Culture)
+        Friend ReadOnly Property TXT_NingunaEmisioSinFecha As String = ResourceManager.GetString("TXT_NingunaEmisioSinFecha", Culture)
+        Friend ReadOnly Property TXT_PREFIX_EMISOR As String = ResourceManager.GetString("TXT_PREFIX_EMISOR", Culture)
+        Friend ReadOnly Property TXT_PREFIX_IDEMP As String = ResourceManager.GetString("TXT_PREFIX_IDEMP", Culture)
+        Friend ReadOnly Property TXT_PREFIX_IntId As String = ResourceManager.GetString("TXT_PREFIX_IntId", Culture)
+        Friend ReadOnly Property TXT_PREFIX_RECEPTOR As String = ResourceManager.GetString("TXT_PREFIX_RECEPTOR", Culture)
+        Friend ReadOnly Property TXT_PREFIX_RFC As String = ResourceManager.GetString("TXT_PREFIX_RFC", Culture)
+        Friend ReadOnly Property TXT_PREFIX_SAT As String = ResourceManager.GetString("TXT_PREFIX_SAT", Culture)
+        Friend ReadOnly Property TXT_PREFIX_SN As String = ResourceManager.GetString("TXT_PREFIX_SN", Culture)
+        Friend ReadOnly Property TXT_PREFIX_UUID As String = ResourceManager.GetString("TXT_PREFIX_UUID", Culture)
+        Friend ReadOnly Property TXT_RealizarImputacionesSinDocumentos As String = ResourceManager.GetString("TXT_RealizarImputacionesSinDocumentos", Culture)
+        Friend ReadOnly Property TXT_TerminadoConsultarEstadoCancelado As String = ResourceManager.GetString("TXT_TerminadoConsultarEstadoCancelado", Culture)
+        Friend ReadOnly Property TXT_UnMomento As String = ResourceManager.GetString("TXT_UnMomento", Culture)
+        Friend ReadOnly Property TXT_ValidezLicenciaPPC As String = ResourceManager.GetString("TXT_ValidezLicenciaPPC", Culture)
+        Friend ReadOnly Property TXT_VariasEmsionesSinFechas As String = ResourceManager.GetString("TXT_VariasEmsionesSinFechas", Culture)
+        Friend ReadOnly Property TitleProcessFinished As String = ResourceManager.GetString("TitleProcessFinished", Culture)
+        Friend ReadOnly Property UNHANDLED_ERROR_MESSAGE As String = ResourceManager.GetString("UNHANDLED_ERROR_MESSAGE", Culture)
+
+    End Module
+
+End Namespace
