@@ -575,6 +575,17 @@ Public Class CLS_gComprobanteDetalleInfo
         End Set
     End Property
 
+    ''' <summary>Every tax (transferred or withheld) of the line, as the XML import reads them; Nothing until set.</summary>
+    Private _Impuesto As List(Of Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_ImpuestoProducto_Info)
+    Public Property Impuesto As List(Of Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_ImpuestoProducto_Info)
+        Get
+            Return _Impuesto
+        End Get
+        Set(value As List(Of Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_ImpuestoProducto_Info))
+            _Impuesto = value
+        End Set
+    End Property
+
     ''' <summary>
     ''' Several column names differ from the property names: Clave maps to ClaveProducto, DescuentoC
     ''' to DescuentoConcepto, Tras_Iva to IvaTraslado and Tras_IEPS to IEPSTraslado. Column names

@@ -1,4 +1,4 @@
-Namespace EntityObjects
+Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
     ''' <summary>
     ''' One tax (transferred or withheld) of one line of an imported CFDI (book gImpuestoProducto);
     ''' IdDetalle is the line's Id in the comprobante detail book.

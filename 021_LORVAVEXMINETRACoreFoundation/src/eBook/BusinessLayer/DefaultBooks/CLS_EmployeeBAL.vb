@@ -1,0 +1,53 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
+
+Namespace eBook.BusinessLayer.DefaultBooks
+    ''' <summary>The employees' book (eEmployee) of payroll records (CLS_EmployeeInfo), its structure and its default integrator.</summary>
+    Public Class CLS_EmployeeBAL
+        Public Const BookName As String = "eEmployee"
+        Public Const TemplateVersion As String = "4.2.0.2"
+        Public Const DefaultIntegradorCode As String = "eIntegradorEmpleados"
+
+        Private ReadOnly m_DataLayer As New EmployeeDAL
+
+        Public Property ConnectionString As String
+            Get
+                Return m_DataLayer.ConnectionString
+            End Get
+            Set(value As String)
+                m_DataLayer.ConnectionString = value
+            End Set
+        End Property
+
+        ''' <summary>One text field per column that CLS_EmployeeInfo.FieldName names, the document's number aside.</summary>
+        Public Function GetEmployeeBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
+            Dim Fields = GetType(CLS_EmployeeInfo.FieldName).GetFields().Select(Function(f) CStr(f.GetValue(Nothing))).
+                Where(Function(n) n <> CLS_EmployeeInfo.FieldName.Id).Select(Function(n) (n, n, 250, False)).ToArray()
+            Return DefaultBookStructure.Build(AssemblyName, BookName, "Empleados", TemplateVersion, "employeeImg", Fields)
+        End Function
+
+        Public Function GetOrCreateDefaultIntegrador() As CLS_IntegradorConfigInfo
+            Return DefaultBookStructure.GetOrCreateIntegrador(DefaultIntegradorCode, BookName, "Integrador Empleados", "Integrador default del sistema para ver Empleados.")
+        End Function
+
+        ''' <summary>The employee with this employee number, or Nothing.</summary>
+        Public Function GetEmployeeByNumEmpleado(ByVal NumEmpleado As String) As CLS_EmployeeInfo
+            Return m_DataLayer.GetByNumEmpleado(NumEmpleado)
+        End Function
+
+        Private Class EmployeeDAL
+            Inherits CLS_BookDAL(Of CLS_EmployeeInfo)
+
+            Protected Overrides ReadOnly Property BookName As String
+                Get
+                    Return CLS_EmployeeBAL.BookName
+                End Get
+            End Property
+
+            Public Function GetByNumEmpleado(ByVal NumEmpleado As String) As CLS_EmployeeInfo
+                Return Record(String.Format("{0} = @p0", Column("NumEmpleado")), NumEmpleado)
+            End Function
+        End Class
+    End Class
+End Namespace
