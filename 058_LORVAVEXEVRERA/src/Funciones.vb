@@ -537,10 +537,6 @@ Public NotInheritable Class Funciones
     End Function
     'IsBase64String
     'Verifies if the specified string is a proper Base64-encoded value
-    ''' <summary>The letters of a text, in order (a folio key's series).</summary>
-    Public Shared Function Letras(ByVal txt As String) As String
-        Return New String(If(txt, String.Empty).Where(AddressOf Char.IsLetter).ToArray())
-    End Function
     Public Shared Function IsBase64String(ByVal str As String) As Boolean
         Try
             Convert.FromBase64String(str)
