@@ -7,7 +7,12 @@ Namespace Business
         Public Const BookName As String = "gOrigen"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Orígenes de los comprobantes")
+            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Orígenes de los comprobantes", "Clave", "Descripcion")
+        End Function
+
+        ''' <summary>The help that lists the origins (key and description), created once.</summary>
+        Public Function GetOrCreateHelp() As Integer
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.GetOrCreateHelp(BookName, "Ayuda Origen", "Clave", "Descripcion")
         End Function
 
         ''' <summary>The default records of the book; none stand in the repository, so there is nothing to add.</summary>
