@@ -50,6 +50,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Mancomunada
             Jerarquica
             FlujoDeTrabajo
+            ''' <summary>The groups sign one after another, in their hierarchical order.</summary>
+            Secuencial = Jerarquica
         End Enum
 
         Public Property Id() As Integer

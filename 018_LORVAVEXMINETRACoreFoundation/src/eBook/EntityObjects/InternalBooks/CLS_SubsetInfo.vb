@@ -36,6 +36,8 @@ Namespace eBook.EntityObjects.InternalBooks
         Public Property SourceDetail As Boolean
         Public Property SourceIdDetail As Integer
         Public Property SourceTypeDetail As eSubSetSourceType
+        ''' <summary>The signature cycle whose documents the subset shows (0: none).</summary>
+        Public Property IdCicloDeFirmas As Integer
         Public Property RelationShipFieldEnc As String = String.Empty
         Public Property RelationShipFieldDet As String = String.Empty
         Public Property AllowNew As Boolean
