@@ -129,7 +129,7 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function UpdateReferencia(ByVal uuid As String, ByVal docsap As String, ByVal referencia As String) As Integer
         Try
             Dim _maestra As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
-            Dim _tahorTableName As String = _maestra.GetHeaderTableName(ModuleEnums.BookNames.tCOMPROBANTE)
+            Dim _tahorTableName As String = _maestra.GetHeaderTableName(BookName)
 
             ' {0} is the invoice header table, {1} the SAP document, {2} the tax reference and {3}
             ' the UUID. Every row with that UUID is updated, not a single row by Id.
@@ -271,9 +271,9 @@ Partial Public Class CLS_ComprobanteDAO
         Dim _result As String
         Dim _builder As New StringBuilder
         With _builder
-            ' SupplierID is written as field:book.field, pointing at ClientBookNro in the tCLIENTE
+            ' SupplierID is written as field:book.field, pointing at ClientBookNro in the clients'
             ' book.
-            .AppendLine(String.Format("{0}:{1}.{2},", Keywords.SupplierID, ModuleEnums.BookNames.tCLIENTE, Keywords.ClientBookNro))
+            .AppendLine(String.Format("{0}:{1}.{2},", Keywords.SupplierID, CLS_ClienteDAO.m_BookNamePrefix, Keywords.ClientBookNro))
             .AppendLine(String.Format("{0},{1},{2},", Keywords.APPROBATIONNUMBER, Keywords.FolioNumero, Keywords.Folio))
             .AppendLine(String.Format("{0},{1},{2},", Keywords.CostCenterId, Keywords.FullName, Keywords.FAC_ReceptorRFC))
             .AppendLine(String.Format("{0},{1},{2},", Keywords.Clave, Keywords.FAC_FECHA_ENTREGA, Keywords.Deleted))
