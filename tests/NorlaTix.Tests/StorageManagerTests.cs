@@ -127,12 +127,11 @@ namespace NorlaTix.Tests
         [Fact]
         public void GetDocument_AFileNeverLoggedIsReadFromTheLegacyUploadsOrTheBookTable()
         {
-            // dbFilesUploaded, dbCONF_BLOQ and the book tables belong to the eBook framework, which
-            // makes them at run time.
+            // dbFilesUploaded and the book tables belong to the eBook framework, which makes them at run
+            // time; dbCONF_BLOQ is the schema's view of the book catalogue (CONF_BLOQ).
             Scalar("IF OBJECT_ID(N'dbFilesUploaded', N'U') IS NULL CREATE TABLE dbFilesUploaded (Cve_Bloq INT, TipoSec NVARCHAR(1), Campo NVARCHAR(128), Enc_Det INT, [FileName] NVARCHAR(260), FileData VARBINARY(MAX))");
-            Scalar("IF OBJECT_ID(N'dbCONF_BLOQ', N'U') IS NULL CREATE TABLE dbCONF_BLOQ (CVE_BLOQ INT, DES_BLOQ NVARCHAR(128), ESTATUS NVARCHAR(1))");
             Scalar("CREATE TABLE Libro" + _bookId + " (NUM_DOC INT, Notas NVARCHAR(100))");
-            Scalar("INSERT INTO dbCONF_BLOQ (CVE_BLOQ, DES_BLOQ, ESTATUS) VALUES (" + _bookId + ", 'Libro" + _bookId + "', 'A')");
+            Scalar("INSERT INTO CONF_BLOQ (Id, Name, Status) VALUES (" + _bookId + ", 'Libro" + _bookId + "', 0)");
             Scalar("INSERT INTO Libro" + _bookId + " (NUM_DOC, Notas) VALUES (4, 'texto del libro')");
             Scalar("INSERT INTO dbFilesUploaded (Cve_Bloq, TipoSec, Campo, Enc_Det, [FileName], FileData) VALUES (" + _bookId + ", 'E', 'NombreZip', 3, 'paquete3.zip', 0x414243)");
             var storage = new StorageManager(_connectionString);
