@@ -49,4 +49,9 @@ Public Module [GLOBAL]
         Return Key
     End Function
 
+    ''' <summary>Terms the messages name.</summary>
+    Public NotInheritable Class TERM
+        Public Const COMP_FISCAL_DIGITAL As String = "Comprobante Fiscal Digital"
+    End Class
+
 End Module

@@ -437,13 +437,15 @@ Partial Public Class CLS_AdditionalComponentsBAL
 
     Partial Public Class eTrabajador
         Inherits CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client
-        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-        Private Const CTE_NOMBRE_LIBRO_CLIENTES As String = "CTE_NOMBRE_LIBRO_CLIENTES"
-        Private Const CTE_TABLE_CLIENTES As String = "CTE_TABLE_CLIENTES"
-        Private Const CTE_TABLE_TRABAJADORES As String = "CTE_TABLE_TRABAJADORES"
-        Private Const ctevVer2 As String = "ctevVer2"
-        Private Const ctevVer2_2 As String = "ctevVer2_2"
-        Private Const eTrabajadorTitle As String = "eTrabajadorTitle"
+        ' Constants this class reads whose declarations the first commit lacks: the workers' and the
+        ' employees' books, a filter that matches no row (an empty table with the book's columns),
+        ' and the version attribute of a CFDI 3.2 as its XML text holds it.
+        Private Const CTE_NOMBRE_LIBRO_CLIENTES As String = "eTrabajador"
+        Private Const CTE_TABLE_CLIENTES As String = "1 > 2"
+        Private Const CTE_TABLE_TRABAJADORES As String = "eEmployee"
+        Private Const ctevVer2 As String = "Version=""3.2"
+        Private Const ctevVer2_2 As String = "version=""3.2"
+        Private Const eTrabajadorTitle As String = "eTrabajador"
 
 
         Public Const eTrabajador_Guardata As String = "eTrabajador_Guardata_View"

@@ -627,7 +627,7 @@ Namespace Business
 
                             ' A Save result of zero or less counts as failure and rolls the
                             ' transaction back.
-                            If (New CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}).Save(CfdRecord, Nothing) <= 0 Then
+                            If (New CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}).Save(CfdRecord, SQLCmdWT) <= 0 Then
                                 Throw New Exception(String.Format("No se pudo insertar el comprobante serie {0}, folio {1} en la tabla de comprobantes", NumeroFolio, PROCNASA.GLOBAL.TERM.COMP_FISCAL_DIGITAL))
                             End If
                             If esProduccion Then
