@@ -1,7 +1,7 @@
 Namespace EntityObjects.cfdv4
     ''' <summary>
-    ''' A CFDI 4.0 (SAT schema cfdv40). The first commit names only its XML namespace, by which the
-    ''' imports tell 4.0 documents apart; no code reads its nodes.
+    ''' Root of the CFDI 4.0 schema; the satellite reads only its namespace, to tell a 4.0 document
+    ''' (the first commit lacks the class; written from its callers).
     ''' </summary>
     Partial Public Class Comprobante
         Public Const [Namespace] As String = "http://www.sat.gob.mx/cfd/4"
