@@ -508,7 +508,7 @@ Partial Public Class ComprobanteImportForm2
 
         Try
 
-            Dim m_CompConBAL As New Core.BusinessLayer.CLS_ComConBAL
+            Dim m_CompConBAL As New CLS_ComConBAL
             Dim m_ComprobanteConfigInfo As New List(Of CLS_CompConInfo)
             Dim connProcnasa As String = ""
             Dim connMinetra As String = ""

@@ -1645,7 +1645,7 @@ Namespace BusinessLayer.Zalrevik
         ''' Returns the id from the DAO insert and writes it into Mercancia.Id, so the caller's
         ''' object holds the stored id afterwards.
         ''' </summary>
-        Public Function Save_Mercancia(ByVal Mercancia As CLS_Mercancia, ByVal IdComercioExterior As Integer) As Integer ' Funcion para guardar los datos de la Informacion de la Mercancia
+        Public Function Save_Mercancia(ByVal Mercancia As EntityObjects.Complementos.CLS_Mercancia, ByVal IdComercioExterior As Integer) As Integer ' Funcion para guardar los datos de la Informacion de la Mercancia
             Dim ret As Integer = 0
             ret = _ComercioExteriorDAO.Insert_Mercancia(Mercancia)
             Mercancia.Id = ret

@@ -494,7 +494,7 @@ Namespace DataLayer.Guardata
         ''' The item's DescripcionesEspecificas are not written here; each one is stored with
         ''' Insert_DescripcionEspecifica.
         ''' </summary>
-        Public Function Insert_Mercancia(Mercancia As CLS_Mercancia) As Integer
+        Public Function Insert_Mercancia(Mercancia As EntityObjects.Complementos.CLS_Mercancia) As Integer
 
             Dim _Id As Integer
             Dim fields As List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues)
