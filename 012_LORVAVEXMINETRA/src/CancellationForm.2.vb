@@ -91,7 +91,7 @@ Partial Public NotInheritable Class CancellationForm
             SetViewMode(0)
             Try
                 FormNameBarStaticItem.Caption = Name
-                _loadingSplash = New CTRL_LoadingSplash(Me, CTRL_LoadingSplash.eLoadingType.Clock, HorzAlignment.Center)
+                _loadingSplash = New CTRL_LoadingSplash(Me, CTRL_LoadingSplash.eLoadingType.LoadingImage, HorzAlignment.Center)
 
                 _backgroundCallback = New CLS_BackgroundCallBack()
                 AddHandler _backgroundCallback.GralCallBack, AddressOf HandleBackgroundResponse
@@ -114,14 +114,14 @@ Partial Public NotInheritable Class CancellationForm
                 ' Any other type gets neither a caption nor grouping.
                 Select Case GetCancelationType()
 
-                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR
-                        grvTabla.ViewCaption = "Facturas por Cancelar"
+                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
+                        GridView1.ViewCaption = "Facturas por Cancelar"
 
                         gcProveedor.GroupIndex = 0
                         gcProveedor.Group()
 
-                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR
-                        grvTabla.ViewCaption = "Cancelaciones solicitadas"
+                    Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
+                        GridView1.ViewCaption = "Cancelaciones solicitadas"
 
                         gcCliente.GroupIndex = 0
                         gcCliente.Group()
@@ -131,7 +131,7 @@ Partial Public NotInheritable Class CancellationForm
 
 
                 xtraTabCFDI.Text = "Resultado consulta en ERP " & ReadLastVerify()
-                btnConsultarRespuestas.Visible = GetCancelationType() <> CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR
+                btnConsultarRespuestas.Visible = GetCancelationType() <> CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
 
                 ' Each project is activated and recorded before its CLS_CancelacionCFDI is built
                 ' and attached. Keep that order so the object is set up under the current project.
@@ -140,7 +140,7 @@ Partial Public NotInheritable Class CancellationForm
                     ActivateProject(ObjProjectConfig.ProjectId)
                     SetCurrentProjectId(CStr(ObjProjectConfig.ProjectId))
 
-                    If GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR Then
+                    If GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
                         Dim objBal As New CLS_CancelacionCFDI()
                         AttachInterfaces(objBal)
 
@@ -158,9 +158,9 @@ Partial Public NotInheritable Class CancellationForm
 
                 Next
 
-                TrabajoBindingSource.DataSource = LoadCancellations(True)
-                If Not TrabajoBindingSource.DataSource Is Nothing Then
-                    Dim data As DataTable = TryCast(TrabajoBindingSource.DataSource, DataTable)
+                GridControl1.DataSource = LoadCancellations(True)
+                If Not GridControl1.DataSource Is Nothing Then
+                    Dim data As DataTable = TryCast(GridControl1.DataSource, DataTable)
                     If Not data Is Nothing Then
                         For Each row As DataRow In data.Rows
 
@@ -168,7 +168,7 @@ Partial Public NotInheritable Class CancellationForm
                             ' xtraTabErroresEmision otherwise. Data columns are looked up by the
                             ' upper-cased Name of these controls, so renaming a control changes
                             ' which column is read.
-                            Dim RFC As String = row.Item(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper).ToString()
+                            Dim RFC As String = row.Item(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper).ToString()
                             Dim UUID As String = row.Item(xtraTabUUID.Name.ToUpper()).ToString()
 
                             ' IsDBNull must come first. AndAlso stops there, so a DBNull UUID
@@ -191,11 +191,11 @@ Partial Public NotInheritable Class CancellationForm
                 ' loads with its default layout.
                 Try
                     Dim xtraGridControlBAL As New CLS_xtraGridControl
-                    xtraGridControlBAL.RestoreDevexpressLayout(Name, GetCancelationType(), grvTabla)
+                    xtraGridControlBAL.RestoreDevexpressLayout(Name, GetCancelationType(), GridView1)
 
                 Catch : End Try
             Catch ex As Exception
-                MessageBox.Show(String.Format("Error al cargar: {0}", ex.Message), MSG_eBookStudio,
+                MessageBox.Show(String.Format("Error al cargar: {0}", ex.Message), StringsCancelaNETWinExe.WMBanner,
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 Cursor = Cursors.Default
@@ -225,14 +225,14 @@ Partial Public NotInheritable Class CancellationForm
             Try
                 ' This is filled only for GENERADOR. For PROVEEDOR it stays empty and is not used.
                 Dim asociacionUUIDporRFC As Dictionary(Of String, List(Of String)) = New Dictionary(Of String, List(Of String))
-                If (GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR) Then
-                    Dim data As DataTable = TryCast(TrabajoBindingSource.DataSource, DataTable)
+                If (GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente) Then
+                    Dim data As DataTable = TryCast(GridControl1.DataSource, DataTable)
                     If (data Is Nothing OrElse data.Rows.Count <= 0) Then
                         If xwaitSplashManager.IsSplashFormVisible Then
                             xwaitSplashManager.CloseWaitForm()
                         End If
 
-                        MessageBox.Show("No hay informaci" & ChrW(243) & "n identificada para ejecutar la consulta con el PAC.", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                        MessageBox.Show("No hay informaci" & ChrW(243) & "n identificada para ejecutar la consulta con el PAC.", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                         Return
                     End If
 
@@ -240,10 +240,10 @@ Partial Public NotInheritable Class CancellationForm
 
                     ' GetSelectedRows yields row handles, and group rows are dropped. listId
                     ' therefore holds handles of data rows only, not record IDs.
-                    Dim selectedRows As Integer() = grvTabla.GetSelectedRows()
+                    Dim selectedRows As Integer() = GridView1.GetSelectedRows()
                     For i As Integer = 0 To selectedRows.Length - 1
                         Dim currentRow = selectedRows(i)
-                        If Not grvTabla.IsGroupRow(currentRow) Then listId.Add(currentRow)
+                        If Not GridView1.IsGroupRow(currentRow) Then listId.Add(currentRow)
                     Next
 
                     If listId.Count <= 0 Then
@@ -251,15 +251,15 @@ Partial Public NotInheritable Class CancellationForm
                             xwaitSplashManager.CloseWaitForm()
                         End If
 
-                        MessageBox.Show("No hay registros identificados para mandar a consultar a el PAC.", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                        MessageBox.Show("No hay registros identificados para mandar a consultar a el PAC.", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                         Return
                     End If
 
                     For Each identifier As Integer In listId
-                        Dim xid As Integer = grvTabla.GetRowCellValue(identifier, colID.Name.ToUpper())
-                        Dim xclient As String = grvTabla.GetRowCellValue(identifier, xtraTabCliente.Name.ToUpper())
-                        Dim xse As String = grvTabla.GetRowCellValue(identifier, xtraTabSubEmpresa.Name.ToUpper())
-                        Dim rfc As String = grvTabla.GetRowCellValue(identifier, xtraTabCFDI.Name.ToUpper())
+                        Dim xid As Integer = GridView1.GetRowCellValue(identifier, colID.Name.ToUpper())
+                        Dim xclient As String = GridView1.GetRowCellValue(identifier, xtraTabCliente.Name.ToUpper())
+                        Dim xse As String = GridView1.GetRowCellValue(identifier, xtraTabSubEmpresa.Name.ToUpper())
+                        Dim rfc As String = GridView1.GetRowCellValue(identifier, xtraTabCFDI.Name.ToUpper())
 
                         ' A single selected row whose ID is not 6 aborts the whole query before
                         ' the provider is contacted. No row is queried, including the valid ones.
@@ -268,12 +268,12 @@ Partial Public NotInheritable Class CancellationForm
                             MessageBox.Show(String.Format("No es posible ejecutar la consulta sobre el siguiente documento: '{0}-{1}'" & vbNewLine & vbNewLine &
                                                           "Solo es posible ejecutar la acci" & ChrW(243) & "n con " &
                                                           "documentos a los que el PAC les haya devuelto una respuesta v" & ChrW(225) & "lida, recuerde ejecutar la acci" &
-                                                          ChrW(243) & "n que corresponda sobre facturas canceladas sin " & ChrW(237) & "tem asociado.", xclient, xse), MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                                                          ChrW(243) & "n que corresponda sobre facturas canceladas sin " & ChrW(237) & "tem asociado.", xclient, xse), StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
                             Return
                         End If
 
-                        Dim subempresaUUID As String = grvTabla.GetRowCellValue(identifier, xtraTabUUID.Name.ToUpper()).ToString()
+                        Dim subempresaUUID As String = GridView1.GetRowCellValue(identifier, xtraTabUUID.Name.ToUpper()).ToString()
 
                         ' Selected UUIDs are grouped by RFC so that each project later receives
                         ' only its own. Duplicates are kept.
@@ -304,9 +304,9 @@ Partial Public NotInheritable Class CancellationForm
                     AttachInterfaces(objBal)
 
                     Select Case GetCancelationType()
-                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR
+                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
                             objBal.ConsultarRespuestasPendientesDeClientes(0, listaCancelados, asociacionUUIDporRFC(proyecto.RFC), True)
-                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR
+                        Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
                             objBal.ConsultarRespuestasPendientesAProveedores(listaCancelados, True)
 
                             If String.IsNullOrEmpty(_cancelConfig.GeneralConfig.DataSource) Then
@@ -335,21 +335,21 @@ Partial Public NotInheritable Class CancellationForm
 
                 ' The data is reloaded once, after every project has been queried. The flag is
                 ' True only for PROVEEDOR, whereas the load always passes True.
-                TrabajoBindingSource.DataSource = LoadCancellations(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.PROVEEDOR)
-                grvTabla.BestFitColumns()
+                GridControl1.DataSource = LoadCancellations(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
+                GridView1.BestFitColumns()
                 xtraTabCFDI.Text = "Resultado consulta en ERP " & ReadLastVerify()
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                MessageBox.Show("Se actualizan los registros consultados correctamente", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                MessageBox.Show("Se actualizan los registros consultados correctamente", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
             Catch ex As Exception
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                MessageBox.Show(ex.Message, MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(ex.Message, StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 ' This runs after success, error or cancellation alike. Pending changes go to
                 ' RunExternalTool only when the upper-cased data source equals
@@ -394,10 +394,10 @@ Partial Public NotInheritable Class CancellationForm
 
                 Dim listId As New List(Of Integer)()
 
-                Dim selectedRows As Integer() = grvTabla.GetSelectedRows()
+                Dim selectedRows As Integer() = GridView1.GetSelectedRows()
                 For i As Integer = 0 To selectedRows.Length - 1
                     Dim currentRow = selectedRows(i)
-                    If Not grvTabla.IsGroupRow(currentRow) Then listId.Add(currentRow)
+                    If Not GridView1.IsGroupRow(currentRow) Then listId.Add(currentRow)
                 Next
 
                 If listId.Count <= 0 Then
@@ -405,7 +405,7 @@ Partial Public NotInheritable Class CancellationForm
                         xwaitSplashManager.CloseWaitForm()
                     End If
 
-                    MessageBox.Show("", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    MessageBox.Show("", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Return
                 End If
 
@@ -415,7 +415,7 @@ Partial Public NotInheritable Class CancellationForm
                         xwaitSplashManager.CloseWaitForm()
                     End If
 
-                    MessageBox.Show("", MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    MessageBox.Show("", StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Return
                 End If
 
@@ -424,9 +424,9 @@ Partial Public NotInheritable Class CancellationForm
                 xwaitSplashManager.SetWaitFormDescription("")
 
                 Dim selectedRow As Integer = listId(0)
-                Dim uuid As String = CStr(grvTabla.GetRowCellValue(selectedRow, xtraTabUUID.Name.ToUpper()))
-                Dim documentId As String = CStr(grvTabla.GetRowCellValue(selectedRow, ""))
-                Dim rfc As String = CStr(grvTabla.GetRowCellValue(selectedRow, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper()))
+                Dim uuid As String = CStr(GridView1.GetRowCellValue(selectedRow, xtraTabUUID.Name.ToUpper()))
+                Dim documentId As String = CStr(GridView1.GetRowCellValue(selectedRow, ""))
+                Dim rfc As String = CStr(GridView1.GetRowCellValue(selectedRow, If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, xtraTabCFDI.Name, xtraTabErroresEmision.Name).ToUpper()))
                 ' The project for the row's RFC is selected before the document is opened. The RFC
                 ' column follows the same type rule as the load.
                 SelectProject(rfc)
@@ -441,14 +441,14 @@ Partial Public NotInheritable Class CancellationForm
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                SatelliteModule.OpenSatelliteDocument(satelites, uuid, CInt(documentId), CType(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.GENERADOR, 3, 2), SatelliteModule.SatelliteKind), True)
+                SatelliteModule.OpenSatelliteDocument(satelites, uuid, CInt(documentId), CType(If(GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, 3, 2), SatelliteModule.SatelliteKind), True)
 
             Catch ex As Exception
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()
                 End If
 
-                MessageBox.Show(String.Format("", ex.Message), MSG_eBookStudio, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show(String.Format("", ex.Message), StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()

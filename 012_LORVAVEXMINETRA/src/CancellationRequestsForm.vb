@@ -61,7 +61,7 @@ Partial Public Class CancellationRequestsForm
                 Me.bEnableEvents = False
                 Me.Cursor = Cursors.WaitCursor
                 Me.FormNameBarStaticItem.Caption = Me.Name
-                Me.ctrlSplashWait = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.WidgetCircle, DevExpress.Utils.HorzAlignment.Default)
+                Me.ctrlSplashWait = New LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash(Me, LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash.eLoadingType.LoadingImage, DevExpress.Utils.HorzAlignment.Default)
                 Me.bgndSaveCall = New LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack()
                 AddHandler Me.bgndSaveCall.GralCallBack, AddressOf GeneraFacturas
 
@@ -272,8 +272,8 @@ Partial Public Class CancellationRequestsForm
 
                     If drItems IsNot Nothing Then
                         If drItems.Length > 0 Then
-                            drItems.Item(0)("Resultado") = e.Response.MssgGral
-                            drItems.Item(0)("EstatusCancelacion") = e.Response.StrValue
+                            drItems(0)("Resultado") = e.Response.MssgGral
+                            drItems(0)("EstatusCancelacion") = e.Response.StrValue
 
 
                             Me.RequestsGrid.RefreshDataSource()

@@ -292,6 +292,10 @@ Public NotInheritable Class Funciones
         End Try
         Return NewStr
     End Function
+    ''' <summary>The letters of the text, in their order; digits, spaces and signs are dropped.</summary>
+    Public Shared Function Letras(ByVal Texto As String) As String
+        Return New String(Texto.Where(Function(c) Char.IsLetter(c)).ToArray())
+    End Function
     'SplitDate
     'Splits a DataRange into a specified number of segments
     Public Enum eSplitDateMode
@@ -533,10 +537,6 @@ Public NotInheritable Class Funciones
     End Function
     'IsBase64String
     'Verifies if the specified string is a proper Base64-encoded value
-    ''' <summary>The letters of a text, in order (a folio key's series).</summary>
-    Public Shared Function Letras(ByVal txt As String) As String
-        Return New String(If(txt, String.Empty).Where(AddressOf Char.IsLetter).ToArray())
-    End Function
     Public Shared Function IsBase64String(ByVal str As String) As Boolean
         Try
             Convert.FromBase64String(str)

@@ -71,6 +71,20 @@ namespace SpreadsheetGear
             set { if (value) sheet.Bold.Add(Key); else sheet.Bold.Remove(Key); }
         }
 
+        internal double FontSize
+        {
+            get => sheet.FontSizes.TryGetValue(Key, out var size) ? size : 11;
+            set => sheet.FontSizes[Key] = value;
+        }
+
+        public IInterior Interior => new Interior(this);
+
+        internal System.Drawing.Color Fill
+        {
+            get => sheet.Fills.TryGetValue(Key, out var color) ? color : System.Drawing.Color.Empty;
+            set => sheet.Fills[Key] = value;
+        }
+
         public void AutoFit()
         {
             for (int c = left; c <= right; c++) sheet.AutoFitColumns.Add(c);

@@ -11,6 +11,9 @@ namespace SpreadsheetGear
         /// <summary>The ranges (top, left, bottom, right) written bold, and the number formats of ranges.</summary>
         internal readonly HashSet<(int, int, int, int)> Bold = new HashSet<(int, int, int, int)>();
         internal readonly Dictionary<(int, int, int, int), string> Formats = new Dictionary<(int, int, int, int), string>();
+        /// <summary>The font sizes and fill colours given to ranges.</summary>
+        internal readonly Dictionary<(int, int, int, int), double> FontSizes = new Dictionary<(int, int, int, int), double>();
+        internal readonly Dictionary<(int, int, int, int), System.Drawing.Color> Fills = new Dictionary<(int, int, int, int), System.Drawing.Color>();
 
         public string Name { get; set; }
 
