@@ -13,7 +13,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.MINETRA.WinForms;
-using LORVAVEX.EVRERA.GLOBAL;        
+using static LORVAVEX.EVRERA.GLOBAL;        
 using SATDownloaderCore.Classes;
 using System;
 using System.Collections.Generic;
@@ -752,7 +752,7 @@ namespace AuditaNET.Forms
                     // reaches 23:59:58 or later.
                     TimeSpan final = finalDate - initialDate ;
 
-                } while (final.TotalSeconds > 1);
+                } while ((finalDate - initialDate).TotalSeconds > 1);
 
                 // Logs the day's total found. A logging failure is ignored and does not stop the
                 // import.
@@ -1038,7 +1038,7 @@ namespace AuditaNET.Forms
                     }
 
                     TimeSpan final = finalDate - initialDate;
-                } while (final.TotalSeconds > 1);
+                } while ((finalDate - initialDate).TotalSeconds > 1);
 
                 try
                 {

@@ -100,7 +100,7 @@ Partial Public Class BulkXmlImportForm
                         ' Files are handled in batches of 100. Example: 250 files give batches
                         ' starting at 0, 100 and 200, and the last one stops when Input + x
                         ' reaches 250.
-                        For Input = 0 To XmlFilesList.Length - 1 Step 100
+                        For Input As Integer = 0 To XmlFilesList.Length - 1 Step 100
                             NewDataTable.Clear()
 
                             For x = 0 To 99
@@ -230,8 +230,8 @@ Partial Public Class BulkXmlImportForm
                                     ' the file as a success.
                                     If XMLvalidator.IsValid(cEBook) Then
                                         DTResults("ResultMessage") = "Procesando.."
-                                        Dim NewComprobante3_3 As New cfdv3_3.Comprobante
-                                        Dim NewComprobante32 As New cfdv3_2.Comprobante
+                                        Dim NewComprobante3_3 As New Facturak.EntityObjects.cfdv3_3.Comprobante
+                                        Dim NewComprobante32 As New Facturak.EntityObjects.cfdv3_2.Comprobante
                                         Dim XMLio1 As New CLS_IoXMLBAL
                                         ' CreategComprobanteObject below reads this NewgMaestra,
                                         ' holding the current file's XML, before NewgMaestra is
@@ -247,7 +247,7 @@ Partial Public Class BulkXmlImportForm
                                         ' Any version other than "3.3" goes through the 3.2
                                         ' loader.
                                         If VersionXML = "3.3" Then
-                                            NewComprobante3_3 = cfdv3_3.Comprobante.LoadFromFile(cEBook)
+                                            NewComprobante3_3 = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(cEBook)
                                             NewgMaestra = CLS_IoXMLBAL.CreategMaestraObject(DTResults)
                                             NewComprobanteInfo = XMLio1.CreategComprobanteObject3_3(NewComprobanteInfo, NewComprobante3_3, cEBook)
                                             ' The discount is stored as Double.
@@ -261,7 +261,7 @@ Partial Public Class BulkXmlImportForm
                                             ValesDeDespensa_Info = GetComplementoValesDeDespensa(NewgMaestra)
 
                                         Else
-                                            NewComprobante32 = cfdv3_2.Comprobante.LoadFromFile(cEBook)
+                                            NewComprobante32 = Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(cEBook)
                                             NewgMaestra = CLS_IoXMLBAL.CreategMaestraObject(DTResults)
                                             XMLvalidator.SetImpuestoISH(NewgMaestra, NewComprobante32)
                                             NewComprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(NewComprobanteInfo, NewComprobante32, cEBook)
@@ -282,7 +282,7 @@ Partial Public Class BulkXmlImportForm
                                         Dim ListadoImpRetenidos As List(Of CLS_gRetencionesInfo) = If(VersionXML = "3.2", gDal.GetImpuestosRetenidos32G(NewComprobante32), gDal.GetImpuestosRetenidos33G(NewComprobante3_3))
                                         ' PagosList is Nothing for non-3.3 files. Its Count is
                                         ' only read inside the 3.3 branch below.
-                                        Dim PagosList As List(Of CLS_Pago) = If(VersionXML = "3.3", gDal.GetPagosG(cEBook), Nothing)
+                                        Dim PagosList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago) = If(VersionXML = "3.3", gDal.GetPagosG(cEBook), Nothing)
 
                                         If VersionXML = "3.2" Then
                                             Reporte = ActualBook.BuildDataBooksG(NewgMaestra, NewComprobanteInfo, ListadoImpTrasladados, ListadoImpRetenidos, PagosList,
@@ -313,7 +313,7 @@ Partial Public Class BulkXmlImportForm
                                                 Dim NewUUIDID As String = NewgMaestra.uuid
                                                 For pagosI = 0 To PagosList.Count - 1 Step 1
 
-                                                    Dim PagosListEx As New List(Of CLS_Pago)
+                                                    Dim PagosListEx As New List(Of Facturak.EntityObjects.Complementos.CLS_Pago)
                                                     PagosListEx.Add(PagosList.Item(pagosI))
                                                     If pagosI > 0 Then
                                                         NewgMaestra.uuid = String.Format("{0}-{1}", NewUUIDID, pagosI.ToString)
@@ -337,27 +337,27 @@ Partial Public Class BulkXmlImportForm
                                         '################### importar recibo de nomina  ############################################
                                         '############################################################################################
                                         Dim ReciboBal As New CLS_ReciboBAL
-                                        Dim cfdv3_2Info As New cfdv3_2.Comprobante
+                                        Dim cfdv3_2Info As New Facturak.EntityObjects.cfdv3_2.Comprobante
                                         Dim NominaList As List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity) = New List(Of CFDLib.Entities.Complementos.Nomina12.NominaEntity)
                                         Dim NominaInfo As New CFDLib.Entities.NominaEntity
 
                                         If NewgMaestra.Origen = "Recibos de Nómina" Then
                                             Dim RNversionXML As String = ""
                                             If VersionXML = "3.3" Then
-                                                ' ReciboBal takes a cfdv3_2.Comprobante, so a 3.3
+                                                ' ReciboBal takes a Facturak.EntityObjects.cfdv3_2.Comprobante, so a 3.3
                                                 ' receipt is copied into that shape. Address fields
                                                 ' are blank strings and ClaveUnidad fills unidad.
-                                                cfdv3_2Info.Complemento = New cfdv3_2.ComprobanteComplemento
+                                                cfdv3_2Info.Complemento = New Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento
                                                 cfdv3_2Info.Complemento.Any = NewComprobante3_3.Complemento.Any
 
-                                                cfdv3_2Info.Emisor = New cfdv3_2.ComprobanteEmisor
+                                                cfdv3_2Info.Emisor = New Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor
                                                 cfdv3_2Info.Emisor.rfc = NewComprobante3_3.Emisor.Rfc
                                                 cfdv3_2Info.Emisor.nombre = NewComprobante3_3.Emisor.Nombre
 
-                                                cfdv3_2Info.Receptor = New cfdv3_2.ComprobanteReceptor
+                                                cfdv3_2Info.Receptor = New Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor
                                                 cfdv3_2Info.Receptor.rfc = NewComprobante3_3.Receptor.Rfc
                                                 cfdv3_2Info.Receptor.nombre = NewComprobante3_3.Receptor.Nombre
-                                                cfdv3_2Info.Receptor.Domicilio = New cfdv3_2.t_Ubicacion
+                                                cfdv3_2Info.Receptor.Domicilio = New Facturak.EntityObjects.cfdv3_2.t_Ubicacion
                                                 cfdv3_2Info.Receptor.Domicilio.calle = ""
                                                 cfdv3_2Info.Receptor.Domicilio.noExterior = ""
                                                 cfdv3_2Info.Receptor.Domicilio.noInterior = ""
@@ -378,9 +378,9 @@ Partial Public Class BulkXmlImportForm
                                                 cfdv3_2Info.formaDePago = NewComprobante3_3.FormaPago
                                                 cfdv3_2Info.subTotal = NewComprobante3_3.SubTotal
                                                 cfdv3_2Info.total = NewComprobante3_3.Total
-                                                cfdv3_2Info.Conceptos = New List(Of cfdv3_2.ComprobanteConcepto)
-                                                For Each concepto33 As cfdv3_3.ComprobanteConcepto In NewComprobante3_3.Conceptos
-                                                    Dim concepto32 As New cfdv3_2.ComprobanteConcepto
+                                                cfdv3_2Info.Conceptos = New List(Of Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto)
+                                                For Each concepto33 As Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto In NewComprobante3_3.Conceptos
+                                                    Dim concepto32 As New Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto
                                                     concepto32.cantidad = concepto33.Cantidad
                                                     concepto32.descripcion = concepto33.Descripcion
                                                     concepto32.importe = concepto33.Importe

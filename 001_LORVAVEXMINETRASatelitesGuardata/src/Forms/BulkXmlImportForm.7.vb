@@ -18,7 +18,7 @@ Partial Public Class BulkXmlImportForm
 
 #Region " Methods "
 
-    Private Function GetDescuento33(Comprobante As Guardata.Core.EntityObjects.cfdv3_3.Comprobante) As Decimal
+    Private Function GetDescuento33(Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As Decimal
 
         Dim tmpDescuento As Double = Comprobante.Descuento
 
@@ -34,7 +34,7 @@ Partial Public Class BulkXmlImportForm
     ''' <summary>
     ''' Only the header discount is read for version 3.2. Line discounts are not summed.
     ''' </summary>
-    Private Function GetDescuento32(Comprobante As Guardata.Core.EntityObjects.cfdv3_2.Comprobante) As Decimal
+    Private Function GetDescuento32(Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As Decimal
 
         Dim tmpDescuento As Double = Comprobante.descuento
 
@@ -46,7 +46,7 @@ Partial Public Class BulkXmlImportForm
 
 #Region " Addenda NumOrden "
 
-    Public Function GetAddendaNumOrden(ByVal gMaestraInfo As Guardata.Core.EntityObjects.CLS_gMaestraInfo, ByVal AddendaNumOrden As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info) As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info
+    Public Shared Function GetAddendaNumOrden(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo, ByVal AddendaNumOrden As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info) As Guardata.Core.EntityObjects.CLS_AddendaNumOrden_Info
 
         Try
 
@@ -96,7 +96,7 @@ Partial Public Class BulkXmlImportForm
 
 #Region " Vales De Despensa "
 
-    Public Function GetComplementoValesDeDespensa(ByVal gMaestraInfo As Guardata.Core.EntityObjects.CLS_gMaestraInfo) As Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info
+    Public Shared Function GetComplementoValesDeDespensa(ByVal gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo) As Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info
 
         Dim tmpEdoCtaCombustible As New Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensa_Info
         Dim tmpDetalle As New List(Of Guardata.Core.EntityObjects.Complementos.CLS_ValesDeDespensaDET_Info)

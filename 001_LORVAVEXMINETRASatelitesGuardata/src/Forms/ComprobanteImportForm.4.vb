@@ -37,7 +37,7 @@ Partial Public Class ComprobanteImportForm
 
         ' The typed document is loaded from the file itself, so its taxes, concepts and payment
         ' type are read independently of the stripped text above.
-        Dim c = cfdv3_3.Comprobante.LoadFromFile(Row("FullFileName"))
+        Dim c = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(Row("FullFileName"))
 
         If maestraObj Is Nothing Then
             Throw New Exception("No he podido crear el objeto gMaestraInfo")
@@ -148,7 +148,7 @@ Partial Public Class ComprobanteImportForm
 
                         ' A payment-type document also saves its payment complement when it
                         ' arrives through the payroll path.
-                        If c.TipoDeComprobante = cfdv3_3.c_TipoDeComprobante.P Then
+                        If c.TipoDeComprobante = Facturak.c_TipoDeComprobante.P Then
                             ReciboBAL.Save3_3Pagos(Row("FullFileName"), maestraId, gMaestraBAL.ConnectionString, True)
                         End If
 
@@ -169,7 +169,7 @@ Partial Public Class ComprobanteImportForm
                 Next
 
             End If
-        ElseIf c.TipoDeComprobante = cfdv3_3.c_TipoDeComprobante.P Then
+        ElseIf c.TipoDeComprobante = Facturak.c_TipoDeComprobante.P Then
 
             Dim cpBAL As New CLS_ComplementosPagosBAL()
             Dim listPagos As List(Of CLS_Pago) = cpBAL.GetListPagosFromXML(Row("FullFileName"), True)
@@ -180,7 +180,7 @@ Partial Public Class ComprobanteImportForm
                 Dim iConteoDocs As Integer = 0
                 Dim uuidDocs As String = maestraObj.uuid
 
-                For Each pv In listPagos
+                For Each pv As CLS_Pago In listPagos
                     ' The same maestraObj is reused for every payment, so the ID and payment
                     ' fields are set again on each pass.
                     maestraObj.ID = 0
@@ -293,7 +293,7 @@ Partial Public Class ComprobanteImportForm
                                     If newIDMerca > 0 Then
                                         If mer.DescripcionesEspecificas.Count > 0 Then
                                             BAL.DeleteComercioExterior("DescripcionEspecifica", newIDMerca)
-                                            For Each dec As Complementos.CLS_DescripcionEspecifica In mer.DescripcionesEspecificas
+                                            For Each dec As Facturak.Entity.CLS_DescripcionEspecifica In mer.DescripcionesEspecificas
                                                 dec.OperacionId = newIDMerca
                                                 BAL.Save_DescripcionEspecifica(dec, newIDMerca)
                                             Next
@@ -334,7 +334,7 @@ Partial Public Class ComprobanteImportForm
             Dim cfdset As New DataSet
             xmlNew.LoadXml(maestraObj.XML)
             Dim BALio As New CLS_IoXMLBAL
-            Dim comp = New Core.EntityObjects.CLS_ComprobanteInfo
+            Dim comp = New Facturak.CLS_ComprobanteInfo
             comp.CFDXML = maestraObj.XML
             BALio.RemoveAddendaNode(comp)
             BALio.RemoveComplementosNode(comp)
@@ -389,7 +389,7 @@ Partial Public Class ComprobanteImportForm
     ''' Uses the header discount. Only when it is zero are the positive concept discounts added up,
     ''' so concepts with 10, 0 and 5.5 give 15.5.
     ''' </summary>
-    Private Function GetDescuento33(ByVal Comprobante As cfdv3_3.Comprobante) As Decimal
+    Private Function GetDescuento33(ByVal Comprobante As Facturak.EntityObjects.cfdv3_3.Comprobante) As Decimal
         Dim descuento33 As Double = Comprobante.Descuento
 
         If descuento33 = 0 Then
@@ -403,7 +403,7 @@ Partial Public Class ComprobanteImportForm
     ''' <summary>
     ''' Version 3.2 takes the header discount as it is, without looking at concepts.
     ''' </summary>
-    Private Function GetDescuento32(ByVal Comprobante As cfdv3_2.Comprobante) As Decimal
+    Private Function GetDescuento32(ByVal Comprobante As Facturak.EntityObjects.cfdv3_2.Comprobante) As Decimal
         Dim descuento32 As Double = Comprobante.descuento
         Return descuento32
     End Function

@@ -10,9 +10,7 @@ using DevExpress.XtraEditors;
 using DevExpress.XtraGrid.Views.Base;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SAT_Central;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Utilities;
 using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraPrinting;
 using DevExpress;
@@ -32,7 +30,7 @@ namespace AuditaNET.Forms.Articulo69
             string Articulo = string.Empty;
             switch (this.CurrentArticle)
             {
-                case ArticleType.Art69:
+                case ArticleType.Articulo69:
                     Articulo = "Articulo 69";
                     break;
                 default:
@@ -322,7 +320,7 @@ namespace AuditaNET.Forms.Articulo69
             foreach (DataRow dr1 in dtRFCResult.Rows)
             {
                 //Se hace la llamada a la BBDD para traer la consulta registrada
-                DataTable DtEstatusRFC = CurrentArticle == ArticleType.Art69 ? cls_ConsultaSAT.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex) : cls_ConsultaSATB.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex);
+                DataTable DtEstatusRFC = CurrentArticle == ArticleType.Articulo69 ? cls_ConsultaSAT.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex) : cls_ConsultaSATB.ValidarEstatusRFC(dr1["RFC"].ToString(), this.comboBoxEditorigenindividual.SelectedIndex);
                 if (DtEstatusRFC != null)
                 {
                     if (dtRFCConsulta == null)

@@ -2,11 +2,8 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using AuditaNET.Properties;
-using LORVAVEX.MINETRA.SAF;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69;
-using LORVAVEX.MINETRA.Webservice;
 using LORVAVEX.MINETRA.WinForms;
 using DevExpress.Utils;
 using DevExpress.XtraPrinting;
@@ -14,7 +11,6 @@ using DevExpress.XtraEditors;
 using IOFile = System.IO.File;
 using Path = System.IO.Path;
 using FileInfo = System.IO.FileInfo;
-using SatWebServiceValidation = LORVAVEX.MINETRA.Webservice.SatWebServiceValidation;
 using System.Data;
 
 namespace AuditaNET.Forms.Articulo69

@@ -7,8 +7,6 @@ using DevExpress.XtraEditors.Controls;
 using DevExpress.XtraEditors.ViewInfo;
 using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
-using LORVAVEX.MINETRA.Core;
-using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_VerificacionCFDIBAL;
 
 namespace AuditaNET.Forms.SATWSProcess
 {
@@ -18,6 +16,8 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			InitializeComponent();
 		}
+		/// <summary>The runs the combo offers, in its order: days back, by year, by month and year.</summary>
+		public enum TipoEjecucion { DiasAtras, PorAnio, PorAnioMes }
 		private int IdProject { get; set; }
 		CLS_Solicitud_BAL SolicitudSATBAL = new CLS_Solicitud_BAL("");
 		DataTable dtEmpresa = new DataTable();

@@ -15,7 +15,6 @@ using AuditaNET.Forms.Paper;
 using AuditaNET.Forms.Dalnolio;
 using AuditaNET.Forms.FenreVik;
 using AuditaNET.Forms.EvveTra;
-using AuditaNET.Forms.Graficas;
 
 namespace AuditaNET.Classes
 {
@@ -1036,7 +1035,7 @@ namespace AuditaNET.Classes
                     performAnalysisMetadataWS(m_ParameterList);
                     break;
                 case "CEEP":
-                    performForm(new xANC740010());
+                    performForm(new AuditaNET.Forms.Dalnolio.xANC740010());
                     break;
                 case "REEP":
                     performEstatusProyectos(m_ParameterList);
@@ -1066,7 +1065,7 @@ namespace AuditaNET.Classes
                     ANBQWS.ShowDialog();
                     break;
                 case "CXLS":
-                    performForm(new xANP100010());
+                    performForm(new AuditaNET.Forms.Utilerias.xANP100010());
                     break;
                 case "TEST2":
                     LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_ImportarCFDISATv2 LORVAVEX112 = new CLS_ImportarCFDISATv2("");

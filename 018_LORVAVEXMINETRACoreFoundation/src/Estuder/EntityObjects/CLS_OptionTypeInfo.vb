@@ -35,6 +35,12 @@ Public Class CLS_OptionTypeInfo
         Executable
         HidenOption
         ReportesIB
+        ''' <summary>A dashboard.</summary>
+        Dash
+        ''' <summary>A report of the books, as Guardata names it.</summary>
+        ReporteLibreria = Reporte
+        ''' <summary>A dashboard, as AuditaNET's option runner names it.</summary>
+        DASHBOARD = Dash
     End Enum
 
 

@@ -88,6 +88,12 @@ Namespace eBOOK.DataLayer
             Return GetTable(Connection(ConnectionString), Sql)
         End Function
 
+        ''' <summary>The folio series key of a book as stored (encoded): the SerialKey of its latest header row, empty when there is none.</summary>
+        Public Function GetFolioSerie(ByVal BookName As String, Optional ByVal ConnectionString As String = Nothing) As String
+            Dim Rows = GetTable(Connection(ConnectionString), String.Format("SELECT [SerialKey] FROM [{0}] ORDER BY [{1}] DESC", GetHeaderTableName(BookName, ConnectionString), DocumentNumberField))
+            Return If(Rows.Rows.Count = 0 OrElse IsDBNull(Rows.Rows(0)(0)), String.Empty, CStr(Rows.Rows(0)(0)))
+        End Function
+
         ''' <summary>Name, type and length of each column of the table.</summary>
         Public Function getTableSchema(ByVal TableName As String, Optional ByVal ConnectionString As String = Nothing) As DataTable
             Return GetTable(Connection(ConnectionString), String.Format("SELECT [{0}], [{1}], [{2}] FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @p0 ORDER BY ORDINAL_POSITION",
@@ -102,7 +108,11 @@ Namespace eBOOK.DataLayer
             Dim Maestra As New CLS_MAESTRA With {.ConnectionString = Conn}
             Dim Table As String = Maestra.GetHeaderTableName(BookName)
             Dim BookId As Integer = New CLS_Conf_Bloq(Conn).GetBookId(BookName)
+            ' The next number is past the last document and not below the book's folio (the one the
+            ' satellites' own SQL takes and advances through dbCONF_BLOQ), which then moves past it.
             Dim Number As Integer = Convert.ToInt32(Value(Conn, String.Format("SELECT COALESCE(MAX([{1}]), 0) + 1 FROM [{0}]", Table, DocumentNumberField)))
+            Number = Math.Max(Number, Convert.ToInt32(If(Value(Conn, String.Format("SELECT COALESCE([ActualFolio], 0) FROM [{0}] WHERE [Id] = @p0", CLS_Conf_Bloq.TableName), BookId), 0)))
+            Run(Conn, String.Format("UPDATE [{0}] SET [ActualFolio] = @p0 WHERE [Id] = @p1", CLS_Conf_Bloq.TableName), Number + 1, BookId)
             Dim Names As New List(Of String) From {DocumentNumberField, DocumentKeyField, DataIdField, BookIdField, StatusField}
             Dim Parameters As New List(Of Object) From {Number, Number, Number, BookId, 0}
             For Each Field As CLS_FieldValues In Values

@@ -12,13 +12,30 @@ namespace SATProcessCore.BusinessLayer
         private readonly CLS_GeneralConfig_DAL GeneralConfigDAL;
 
         /// <summary>
-        /// An empty connection string reads the system database.
+        /// An empty or absent connection string reads the system database.
         /// </summary>
-        public CLS_GeneralConfig_BAL(string ConnectionString)
+        public CLS_GeneralConfig_BAL(string ConnectionString = null)
         {
             GeneralConfigDAL = new CLS_GeneralConfig_DAL();
             if (!string.IsNullOrEmpty(ConnectionString))
                 GeneralConfigDAL.ConnectionString = ConnectionString;
+        }
+
+        /// <summary>
+        /// Connection of the book; empty reads the system database.
+        /// </summary>
+        public string ConnectionString
+        {
+            get { return GeneralConfigDAL.ConnectionString; }
+            set { if (!string.IsNullOrEmpty(value)) GeneralConfigDAL.ConnectionString = value; }
+        }
+
+        /// <summary>
+        /// Stores the configuration: a new one (Id 0) is inserted, an existing one updated.
+        /// </summary>
+        public int Save(CLS_GeneralConfig_Info GeneralConfigInfo)
+        {
+            return GeneralConfigInfo.Id > 0 ? GeneralConfigDAL.Update(GeneralConfigInfo) : GeneralConfigDAL.Insert(GeneralConfigInfo);
         }
 
         public CLS_GeneralConfig_Info GetGeneralConfigInfo()

@@ -19,6 +19,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Interno = 6
             Report = 7
             View = 8
+            ''' <summary>A subset over a book's template view (its header fields as columns).</summary>
+            BookTemplateView = 9
         End Enum
 
         ''' <summary>Whether a file is generated from the subset.</summary>
@@ -34,6 +36,8 @@ Namespace eBook.EntityObjects.InternalBooks
         Public Property SourceDetail As Boolean
         Public Property SourceIdDetail As Integer
         Public Property SourceTypeDetail As eSubSetSourceType
+        ''' <summary>The signature cycle whose documents the subset shows (0: none).</summary>
+        Public Property IdCicloDeFirmas As Integer
         Public Property RelationShipFieldEnc As String = String.Empty
         Public Property RelationShipFieldDet As String = String.Empty
         Public Property AllowNew As Boolean

@@ -10,6 +10,15 @@ using System.Xml;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
+    // these names stand in two of the referenced namespaces: the one this file means
+    using DeduccionEntity = CFDLib.Entities.Complementos.Nomina12.DeduccionEntity;
+    using DeduccionesEntity = CFDLib.Entities.Complementos.Nomina12.DeduccionesEntity;
+    using EmisorEntity = CFDLib.Entities.Complementos.Nomina12.EmisorEntity;
+    using IncapacidadEntity = CFDLib.Entities.Complementos.Nomina12.IncapacidadEntity;
+    using PercepcionEntity = CFDLib.Entities.Complementos.Nomina12.PercepcionEntity;
+    using PercepcionesEntity = CFDLib.Entities.Complementos.Nomina12.PercepcionesEntity;
+    using ReceptorEntity = CFDLib.Entities.Complementos.Nomina12.ReceptorEntity;
+
     public partial class CLS_LoaderDataSet
     {
         /// <summary>
@@ -18,11 +27,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// at all. Returns an empty list when elements exist but none is a payroll node. Callers
         /// must handle both cases.
         /// </summary>
-        private List<NominaEntity> CreateNomina12Object_List(string FileName, Comprobante Comprobante)
+        private List<CFDLib.Entities.Complementos.Nomina12.NominaEntity> CreateNomina12Object_List(string FileName, Comprobante Comprobante)
         {
             try
             {
-                List<NominaEntity> nominaListResponse = new List<NominaEntity>();
+                List<CFDLib.Entities.Complementos.Nomina12.NominaEntity> nominaListResponse = new List<CFDLib.Entities.Complementos.Nomina12.NominaEntity>();
 
                 //Si no existe el complemento nomina, no tiene caso que continue. 
                 if (Comprobante.Complemento.Any == null)
@@ -43,7 +52,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     // result.
                     if (node.Name == "nomina12:Nomina")
                     {
-                        NominaEntity nominaEntity = new NominaEntity();
+                        CFDLib.Entities.Complementos.Nomina12.NominaEntity nominaEntity = new CFDLib.Entities.Complementos.Nomina12.NominaEntity();
                         foreach (XmlAttribute xmlAttribute in node.Attributes)
                         {
                             // Attribute names are lower-cased before matching, so "TipoNomina" and

@@ -125,6 +125,9 @@ namespace DevExpress.XtraGrid.Views.Grid
             EndUpdate();
         }
 
+        /// <summary>The rows keep one height here, so the automatic height changes nothing.</summary>
+        public void BestFitColumns(bool applyAutoHeight) { BestFitColumns(); }
+
         /// <summary>The shown columns and the text of each shown row, as exports write them.</summary>
         internal void GetTable(out List<string> headers, out List<object[]> rows)
         {
@@ -181,6 +184,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void ExpandAllGroups() { }
         public void CollapseAllGroups() { }
 
+        /// <summary>A detail (master-detail) view is a clone shown under a master row; the stand-in shows none.</summary>
+        public bool IsDetailView { get { return false; } }
         public bool IsFindPanelVisible { get { return GridControl != null && GridControl.FindPanelVisible; } }
 
         public void ShowFindPanel() { if (GridControl != null) GridControl.FindPanelVisible = true; }
@@ -272,6 +277,10 @@ namespace DevExpress.XtraGrid.Views.Grid
         {
             using (var s = System.IO.File.Create(path)) SaveLayoutToStream(s);
         }
+
+        public void SaveLayoutToXml(string path, DevExpress.Utils.OptionsLayoutBase options) { SaveLayoutToXml(path); }
+
+        public void RestoreLayoutFromXml(string path, DevExpress.Utils.OptionsLayoutBase options) { RestoreLayoutFromXml(path); }
 
         public void RestoreLayoutFromXml(string path)
         {
