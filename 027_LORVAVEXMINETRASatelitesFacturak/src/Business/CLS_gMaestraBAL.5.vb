@@ -673,6 +673,13 @@ Namespace Business
             Return idRestult
         End Function
 
+        ''' <summary>
+        ''' Help id of the company catalogue, used by the company question of the reports.
+        ''' </summary>
+        Public Function GerPublicHelpDataID() As Integer
+            Return New CLS_CompaniaBAL().GetHelpCompany()
+        End Function
+
 #End Region
 
     End Class
