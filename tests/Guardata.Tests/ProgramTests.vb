@@ -6,11 +6,9 @@ Public Class ProgramTests
 
     Private Shared ReadOnly Program As String = GetType(LORVAVEX.MINETRA.Satelites.Guardata.Classes.CLS_MenuOption).Assembly.Location
 
-    Private Shared Function BookCount(ByVal StandIn As SqlServerStandIn) As Integer
-        Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")), Count As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM CONF_BLOQ", Connection)
-            Connection.Open()
-            Return CInt(Count.ExecuteScalar())
-        End Using
+    ''' <summary>Runs Guardata.exe admin admin CHKAUTO on the pipe CLS_MenuOption names.</summary>
+    Private Shared Function RunChkAuto(ByVal Program As String) As String
+        Return SatelliteProgram.RunChkAuto(Program, "ConnectionServer")
     End Function
 
     <Fact>

@@ -1,12 +1,11 @@
-Imports System.IO.Pipes
-
 ''' <summary>
 ''' A satellite program started as its host starts it: on the stand-in's project (checked as a new
-''' installation checks it), with Lorvavex.config beside the program, and the pipe ConnectionServer that
+''' installation checks it), with Lorvavex.config beside the program, and the host's end of the pipe that
 ''' CHKAUTO writes its progress or its error to.
 ''' </summary>
 Public Module SatelliteProgram
 
+    ''' <summary>The project on the stand-in, after the project check a new installation runs first.</summary>
     Public Sub CheckProject(ByVal StandIn As SqlServerStandIn)
         Dim Address As String = "127.0.0.1," & StandIn.Port
         Dim Project As New LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo With {
@@ -17,6 +16,7 @@ Public Module SatelliteProgram
         Assert.True(New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project().VerifyProjectDatabases(Project))
     End Sub
 
+    ''' <summary>Lorvavex.config beside the program (the folder as the program names it), on the stand-in.</summary>
     Public Sub WriteConfig(ByVal StandIn As SqlServerStandIn, ByVal Program As String)
         Dim Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = StandIn.Config()
         Dim Written As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Lorvavex", Path.GetDirectoryName(Program) & "\")
@@ -27,16 +27,17 @@ Public Module SatelliteProgram
         Written.LoadXMLSchema() : Written.Save()
     End Sub
 
-    ''' <summary>Runs the program with admin admin CHKAUTO: the messages it writes to the pipe (byte mode: Mono has no message mode).</summary>
-    Public Function RunChkAuto(ByVal Program As String) As String
-        Using Host As New NamedPipeServerStream("ConnectionServer"),
-              Run As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" admin admin CHKAUTO", Program)) With {.UseShellExecute = False})
-            Dim Connecting As IAsyncResult = Host.BeginWaitForConnection(Nothing, Nothing)
-            Assert.True(Connecting.AsyncWaitHandle.WaitOne(120000), "the program did not connect to its host")
-            Host.EndWaitForConnection(Connecting)
-            Dim Messages As String = New StreamReader(Host, Text.Encoding.ASCII).ReadToEnd()
-            Assert.True(Run.WaitForExit(60000), "the program did not end")
-            Return Messages
+    ''' <summary>Runs the program with admin admin CHKAUTO as its host does: the messages it writes to the pipe Server.</summary>
+    Public Function RunChkAuto(ByVal Program As String, ByVal Server As String) As String
+        Using Host As New PipeHost(Server)
+            Return Host.Run(Program, "admin admin CHKAUTO")
+        End Using
+    End Function
+
+    Public Function BookCount(ByVal StandIn As SqlServerStandIn) As Integer
+        Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")), Count As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM CONF_BLOQ", Connection)
+            Connection.Open()
+            Return CInt(Count.ExecuteScalar())
         End Using
     End Function
 
