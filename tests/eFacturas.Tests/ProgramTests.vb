@@ -38,7 +38,7 @@ Public Class ProgramTests
         End Using
         Dim Log As String = String.Join(Environment.NewLine, Directory.GetFiles(WorkFolder, "*.txt", SearchOption.AllDirectories).Select(AddressOf File.ReadAllText))
         Directory.Delete(WorkFolder, True)
-        Assert.Contains("comprobantes por correo", Log)
+        Assert.Contains("comprobantes por correo terminada", Log)
     End Sub
 
     <Fact>
