@@ -95,3 +95,8 @@ Partial Public NotInheritable Class CancelacionResponseForm
     End Sub
 
 End Class
+
+''' <summary>The response grid's columns (JUUID: the UUID column, read upper-cased).</summary>
+Friend Module CANCELA_NET_COLUMN_FORM
+    Public Const JUUID As String = "UUID"
+End Module

@@ -205,7 +205,7 @@ Partial Public NotInheritable Class CancellationForm
         End If
     End Sub
 
-    Private Sub HandleCancelationRequestClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs)
+    Private Sub HandleCancelationRequestClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiConsultarRespuestas.ItemClick
 
         ' This handler uses the same guard as the load. The Return statements below still pass
         ' through Finally, so the guard, the cursor and the pending changes are handled even when

@@ -62,7 +62,7 @@ Partial Public NotInheritable Class CancellationForm
             Try
                 ' The saved layout is stored per form name and cancellation type. A failed restore
                 ' is ignored so the loaded data stays on screen.
-                Call New CLS_xtraGridControl().RestoreDevexpressLayout(Me.Name, CStr(Me.GetCancelationType()), GridLayoutItem)
+                Call New CLS_xtraGridControl().RestoreDevexpressLayout(Me.Name, CStr(Me.GetCancelationType()), GridView1)
             Catch
                 'Continuar
             End Try

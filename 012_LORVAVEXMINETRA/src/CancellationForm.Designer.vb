@@ -86,6 +86,16 @@ Partial Class CancellationForm
         Me.LayoutRoot = New DevExpress.XtraLayout.LayoutControlGroup()
         Me.CaptionLayoutItem = New DevExpress.XtraLayout.LayoutControlItem()
         Me.GridLayoutItem = New DevExpress.XtraLayout.LayoutControlItem()
+        Me.gcProveedor = New DevExpress.XtraGrid.Columns.GridColumn()
+        Me.gcCliente = New DevExpress.XtraGrid.Columns.GridColumn()
+        Me.colID = New DevExpress.XtraGrid.Columns.GridColumn()
+        Me.bbiConsultarRespuestas = New DevExpress.XtraBars.BarButtonItem()
+        Me.btnConsultarRespuestas = New DevExpress.XtraEditors.SimpleButton()
+        Me.xtraTabCFDI = New DevExpress.XtraTab.XtraTabPage()
+        Me.xtraTabErroresEmision = New DevExpress.XtraTab.XtraTabPage()
+        Me.xtraTabUUID = New DevExpress.XtraTab.XtraTabPage()
+        Me.xtraTabCliente = New DevExpress.XtraTab.XtraTabPage()
+        Me.xtraTabSubEmpresa = New DevExpress.XtraTab.XtraTabPage()
         CType(Me.RibbonControl, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.ClientPanel, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.ClientPanel.SuspendLayout()
@@ -111,6 +121,7 @@ Partial Class CancellationForm
         Me.RibbonControl.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.BarButtonItem6_jdklsjdklsjld, Me.barSubItemFolder, Me.BarButtonItem1, Me.BarItem1, Me.BarButtonItem12, Me.BarButtonItem11, Me.BarButtonItem15, Me.BarSubItem1, Me.ActionButton})
         Me.RibbonControl.LargeImages = Me.SmallImageCollection
         Me.RibbonControl.MaxItemId = 30
+        Me.RibbonControl.Items.Add(Me.bbiConsultarRespuestas)
         Me.RibbonControl.Pages.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPage() {Me.RibbonPage1})
         Me.RibbonControl.Size = New System.Drawing.Size(786, 130)
         Me.RibbonControl.Toolbar.ShowCustomizeItem = False
@@ -457,6 +468,7 @@ Partial Class CancellationForm
         '
         Me.RibbonPageGroup3.ItemLinks.Add(Me.BarSubItem1)
         Me.RibbonPageGroup3.ItemLinks.Add(Me.ActionButton)
+        Me.RibbonPageGroup3.ItemLinks.Add(Me.bbiConsultarRespuestas)
         Me.RibbonPageGroup3.Name = "RibbonPageGroup3"
         Me.RibbonPageGroup3.Text = "Rechazos"
         '
@@ -646,6 +658,50 @@ Partial Class CancellationForm
         Me.GridLayoutItem.TextSize = New System.Drawing.Size(0, 0)
         Me.GridLayoutItem.TextVisible = False
         '
+        'gcProveedor
+        '
+        Me.gcProveedor.Caption = "Proveedor"
+        Me.gcProveedor.FieldName = "EMISOR_RFC"
+        Me.gcProveedor.Name = "gcProveedor"
+        Me.GridView1.Columns.Add(Me.gcProveedor)
+        '
+        'gcCliente
+        '
+        Me.gcCliente.Caption = "Cliente"
+        Me.gcCliente.FieldName = "RECEPTOR_RFC"
+        Me.gcCliente.Name = "gcCliente"
+        Me.GridView1.Columns.Add(Me.gcCliente)
+        '
+        'colID (the code reads the cancellation's status column by this name)
+        '
+        Me.colID.Name = "ID_ESTATUS_CANCELACION"
+        '
+        'bbiConsultarRespuestas
+        '
+        Me.bbiConsultarRespuestas.Caption = "Consultar respuestas"
+        Me.bbiConsultarRespuestas.Name = "bbiConsultarRespuestas"
+        Me.bbiConsultarRespuestas.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.Large
+        '
+        'btnConsultarRespuestas
+        '
+        Me.btnConsultarRespuestas.Name = "btnConsultarRespuestas"
+        Me.btnConsultarRespuestas.Text = "Consultar respuestas"
+        '
+        'xtraTabCFDI, xtraTabErroresEmision, xtraTabUUID (the code reads the issuer's RFC, the
+        'receiver's RFC and the UUID columns by these names)
+        '
+        Me.xtraTabCFDI.Name = "EMISOR_RFC"
+        Me.xtraTabErroresEmision.Name = "RECEPTOR_RFC"
+        Me.xtraTabUUID.Name = "UUID"
+        '
+        'xtraTabCliente
+        '
+        Me.xtraTabCliente.Name = "xtraTabCliente"
+        '
+        'xtraTabSubEmpresa
+        '
+        Me.xtraTabSubEmpresa.Name = "xtraTabSubEmpresa"
+        '
         'CancellationForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -728,4 +784,14 @@ Partial Class CancellationForm
     Friend LayoutRoot As DevExpress.XtraLayout.LayoutControlGroup
     Friend CaptionLayoutItem As DevExpress.XtraLayout.LayoutControlItem
     Friend GridLayoutItem As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents gcProveedor As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents gcCliente As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colID As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents bbiConsultarRespuestas As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents btnConsultarRespuestas As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents xtraTabCFDI As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents xtraTabErroresEmision As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents xtraTabUUID As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents xtraTabCliente As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents xtraTabSubEmpresa As DevExpress.XtraTab.XtraTabPage
 End Class

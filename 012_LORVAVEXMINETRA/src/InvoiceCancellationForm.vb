@@ -97,6 +97,29 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     ''' <summary>Whether the option opened the window in automatic mode (its second parameter).</summary>
     Private _automaticMode As Boolean
 
+    ''' <summary>The pending cancellations' columns: the cancellation book's own, and the three the window adds.</summary>
+    Private Const COL_ID_CANCEL_ATTEMP As String = "ID_FACTURA_CANCELACION"
+    Private Const COL_ESTATUS_CANCELACION As String = "ID_ESTATUS_CANCELACION"
+    Private Const COL_UUID As String = "UUID"
+    Private Const COL_ESTATUS As String = "estado"
+    Private Const COL_ESTATUS_EBOOK As String = "Mssg"
+    Private Const COL_VERIFICADO As String = "IsProduction"
+    ''' <summary>The eBook status of a row without UUID (its declaration is missing: it holds its name).</summary>
+    Private Const strNA As String = "strNA"
+
+    ''' <summary>The books whose presence ProcessCancelationsByStatus checks, as the cancellation window checks them.</summary>
+    Private NotInheritable Class V33
+        Public Const EMITIDOSBOOK As String = "AuditaNET"
+        Public Const SATBOOK As String = "ComprobantesSAT"
+    End Class
+
+    ''' <summary>The data sources ProcessCancelationsByStatus completes the requests from, under the names the configuration gives them.</summary>
+    Private NotInheritable Class eFacturasCoreConfig
+        Public Const VersionId_32 As String = "COMPROBANTESSAT"
+        Public Const VersionId_33 As String = "GUARDATA"
+        Public Const VersionId_Facturas As String = "CFDRERECIBOS"
+    End Class
+
 #End Region
 
 #Region " Constructor "

@@ -7,4 +7,5 @@ Public Enum TypeCFD As Integer
     Traslado = 3
     Nomina = 4
     Pago = 5
+    Gasto = 6
 End Enum

@@ -26,6 +26,14 @@ Namespace eBook
 
         Public Const Kardex_Category As String = "Kardex"
     End Class
+
+    ''' <summary>The report columns the satellites' grids read (COL_ESTATUS_SAT: its declaration is missing, it holds its name).</summary>
+    Public NotInheritable Class Reports
+        Private Sub New()
+        End Sub
+
+        Public Const COL_ESTATUS_SAT As String = "COL_ESTATUS_SAT"
+    End Class
 End Namespace
 
 Namespace eBook.DataLayer
