@@ -89,6 +89,7 @@ Partial Class CancellationForm
         Me.gcProveedor = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.gcCliente = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.colID = New DevExpress.XtraGrid.Columns.GridColumn()
+        Me._statusColumn = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.bbiConsultarRespuestas = New DevExpress.XtraBars.BarButtonItem()
         Me.btnConsultarRespuestas = New DevExpress.XtraEditors.SimpleButton()
         Me.xtraTabCFDI = New DevExpress.XtraTab.XtraTabPage()
@@ -671,6 +672,13 @@ Partial Class CancellationForm
         Me.gcCliente.FieldName = "RECEPTOR_RFC"
         Me.gcCliente.Name = "gcCliente"
         Me.GridView1.Columns.Add(Me.gcCliente)
+        '
+        '_statusColumn (the status the load writes; shown and grouped outside production)
+        '
+        Me._statusColumn.Caption = "Estado"
+        Me._statusColumn.FieldName = "estado"
+        Me._statusColumn.Name = "_statusColumn"
+        Me.GridView1.Columns.Add(Me._statusColumn)
         '
         'colID (the code reads the cancellation's status column by this name)
         '
