@@ -104,8 +104,8 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     Private Const COL_ESTATUS As String = "estado"
     Private Const COL_ESTATUS_EBOOK As String = "Mssg"
     Private Const COL_VERIFICADO As String = "IsProduction"
-    ''' <summary>The eBook status of a row without UUID (its declaration is missing: it holds its name).</summary>
-    Private Const strNA As String = "strNA"
+    ''' <summary>The eBook status of a row without UUID.</summary>
+    Private Const strNA As String = "N/A"
 
     ''' <summary>The books whose presence ProcessCancelationsByStatus checks, as the cancellation window checks them.</summary>
     Private NotInheritable Class V33

@@ -27,12 +27,12 @@ Namespace eBook
         Public Const Kardex_Category As String = "Kardex"
     End Class
 
-    ''' <summary>The report columns the satellites' grids read (COL_ESTATUS_SAT: its declaration is missing, it holds its name).</summary>
+    ''' <summary>The report columns the satellites' grids read (COL_ESTATUS_SAT: the SAT status, as the satellites' SQL names it).</summary>
     Public NotInheritable Class Reports
         Private Sub New()
         End Sub
 
-        Public Const COL_ESTATUS_SAT As String = "COL_ESTATUS_SAT"
+        Public Const COL_ESTATUS_SAT As String = "Estatus_SAT"
     End Class
 End Namespace
 
