@@ -307,14 +307,14 @@ Namespace Business
         End Function
 
         ''' <summary>
-        ''' Builds, signs and stamps a payment CFDI for OperacionInfo, carrying the given Pagos as
-        ''' its RecepcionPagos complement, then saves it as a comprobante. Several steps share one
+        ''' Builds, signs and (unless Timbrar is False) stamps a payment CFDI for OperacionInfo, carrying
+        ''' the given Pagos as its RecepcionPagos complement, then saves it as a comprobante. Several steps share one
         ''' SqlCommandWithTransaction: the serie lookup, the folio-control read, the invoice-control
         ''' row and the final commit. On success the saved CLS_ComprobanteInfo is returned. On any
         ''' failure the error is written to the Bitacora and rethrown as a plain Exception whose
         ''' message holds the original message and stack trace.
         ''' </summary>
-        Public Function CreateCfdWithLorvavexLibrary2(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Pagos As List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago)) As CLS_ComprobanteInfo
+        Public Function CreateCfdWithLorvavexLibrary2(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Pagos As List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago), Optional ByVal Timbrar As Boolean = True) As CLS_ComprobanteInfo
             Dim CfdRecord As CLS_ComprobanteInfo = Nothing
             Dim eConfig As CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo
             Dim TempPath As String
@@ -531,7 +531,7 @@ Namespace Business
                     ' CFDIEnProduccion And SendCFDIToMinetra, so that flag is True only when both
                     ' settings are. Providers that have no case here, including ePlanning and
                     ' FacturacionModerna, reach Case Else and throw.
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
+                    If Timbrar AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
                         With CType(New CFDLib.CFD33, CFDLib.CFD33)
                             Select Case gGeneralConfig.PSECFDI
                                 Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Edicom
@@ -594,10 +594,11 @@ Namespace Business
                         CfdRecord.NumeroRemision = OperacionInfo.NumeroRemision
                         CfdRecord.Moneda = OperacionInfo.Moneda
                         CfdRecord.Paridad = OperacionInfo.Paridad
-                        ' UUID and FechaTimbrado come from the stamp, so the provider result must
-                        ' include a TimbreFiscalDigital.
-                        CfdRecord.UUID = ResultadoCFDI.TimbreFiscalDigital.UUID
-                        CfdRecord.FechaTimbrado = ResultadoCFDI.TimbreFiscalDigital.FechaTimbrado
+                        ' UUID and FechaTimbrado come from the stamp; an unstamped CFDI has neither.
+                        If ResultadoCFDI.TimbreFiscalDigital IsNot Nothing Then
+                            CfdRecord.UUID = ResultadoCFDI.TimbreFiscalDigital.UUID
+                            CfdRecord.FechaTimbrado = ResultadoCFDI.TimbreFiscalDigital.FechaTimbrado
+                        End If
                         ' For CFDVersion 1, 3 or 4, the provider is copied across the two enums by
                         ' name. For any other version, PSECFDI keeps the record's default.
                         If gGeneralConfig.CFDVersion = 1 Or gGeneralConfig.CFDVersion = 3 Or gGeneralConfig.CFDVersion = 4 Then 'Versiones con PSE

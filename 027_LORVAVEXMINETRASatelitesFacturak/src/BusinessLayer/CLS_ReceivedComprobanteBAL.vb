@@ -708,7 +708,7 @@ Public Class CLS_ReceivedComprobanteBAL
             ' gets "1", as the constants are declared.
             UsuariosFirmantes1.IdUsuario = ClaveUsuarioFirmante1
             UsuariosFirmantes1.Iniciales = "UF1"
-            UsuariosFirmantes1.Nombre = "UF1"
+            UsuariosFirmantes1.Nombre = "U.Firmante1"
 
 
             usuariosFirmantesBal.Save(UsuariosFirmantes1)
@@ -721,7 +721,7 @@ Public Class CLS_ReceivedComprobanteBAL
             UsuariosFirmantes2.IdGrupo = idGrupo2
             UsuariosFirmantes2.IdUsuario = ClaveUsuarioFirmante2
             UsuariosFirmantes2.Iniciales = "uf2"
-            UsuariosFirmantes2.Nombre = "uf2"
+            UsuariosFirmantes2.Nombre = "U.Firmante2"
             usuariosFirmantesBal.Save(UsuariosFirmantes2)
 
 

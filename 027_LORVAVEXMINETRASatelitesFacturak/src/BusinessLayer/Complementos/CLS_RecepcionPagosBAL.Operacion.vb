@@ -8,9 +8,9 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
     ''' </summary>
     Partial Public Class CLS_RecepcionPagosBAL
 
-        ''' <summary>The payment CFDI of an operation with its payments, built by Facturak's complement class.</summary>
+        ''' <summary>The payment CFDI of an operation with its payments, built and sealed by Facturak's complement class and left unstamped.</summary>
         Public Function CreateCfdSinTimbrar(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Pagos As List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago), ByVal TempPath As String) As CLS_ComprobanteInfo
-            Return New Business.CLS_ComplementosPagosBAL With {.ConnectionString = ConnectionString}.CreateCfdWithLorvavexLibrary2(OperacionInfo, Pagos)
+            Return New Business.CLS_ComplementosPagosBAL With {.ConnectionString = ConnectionString}.CreateCfdWithLorvavexLibrary2(OperacionInfo, Pagos, False)
         End Function
 
         ''' <summary>The journal entry of a payment (or of its cancellation); returns its folio, empty when none was recorded.</summary>

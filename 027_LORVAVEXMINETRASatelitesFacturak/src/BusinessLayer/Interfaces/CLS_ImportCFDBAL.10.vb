@@ -8,7 +8,9 @@ Imports UTILS = LORVAVEX.EVRERA.UTILS
 
 Namespace BusinessLayer.Interfaces
     Partial Public Class CLS_ImportCFDBAL
-        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        ' Constants this class reads whose declarations the first commit lacks. The mail's markup and formats are
+        ' written from their uses below (cells in the order of the detail rows); the ones still holding their own
+        ' name stand nowhere in the repository (README, eFacturasCore).
         Private Const CUSTOMER_NOT_VALIDATED As String = "CUSTOMER_NOT_VALIDATED"
         Private Const ComprobanteExterno As String = "ComprobanteExterno"
         Private Const Const_Campo_CFD_ReceptorAliasName As String = "Const_Campo_CFD_ReceptorAliasName"
@@ -30,29 +32,30 @@ Namespace BusinessLayer.Interfaces
         Private Const Const_Campo_SATEmisorNombre As String = "Const_Campo_SATEmisorNombre"
         Private Const Const_Campo_SATReceptorClave As String = "Const_Campo_SATReceptorClave"
         Private Const Const_Campo_Status As String = "Const_Campo_Status"
-        Private Const Const_Campo_TFD_RuledPathFile As String = "Const_Campo_TFD_RuledPathFile"
+        ' The stamp file path column and its UUID pattern, as the suppliers' mail (CLS_ImportCFDBAL.9) reads them.
+        Private Shared ReadOnly Const_Campo_TFD_RuledPathFile As String = Na(765743433)
         Private Const Const_Campo_isEdit As String = "Const_Campo_isEdit"
         Private Const Const_Campo_isNew As String = "Const_Campo_isNew"
         Private Const Const_CartaPorteVersion As String = "Const_CartaPorteVersion"
-        Private Const Const_Color_HEX_DarkBlue As String = "Const_Color_HEX_DarkBlue"
+        Private Const Const_Color_HEX_DarkBlue As String = "#00008B"
         Private Const Const_Color_HEX_LatestVersion As String = "Const_Color_HEX_LatestVersion"
-        Private Const Const_Color_HEX_Letter_DarkBlue As String = "Const_Color_HEX_Letter_DarkBlue"
+        Private Const Const_Color_HEX_Letter_DarkBlue As String = "#00008B"
         Private Const Const_Color_HEX_Letter_LatestVersion As String = "Const_Color_HEX_Letter_LatestVersion"
-        Private Const Const_DIV_BLANKLINE_WIDTHCOMMENTS As String = "Const_DIV_BLANKLINE_WIDTHCOMMENTS"
-        Private Const Const_DIV_DataRow_Bold As String = "Const_DIV_DataRow_Bold"
-        Private Const Const_Decimal_Format_Default As String = "Const_Decimal_Format_Default"
-        Private Const Const_HTML_Body_End As String = "Const_HTML_Body_End"
-        Private Const Const_HTML_Body_Final As String = "Const_HTML_Body_Final"
-        Private Const Const_HTML_Body_Start As String = "Const_HTML_Body_Start"
-        Private Const Const_HTML_Envelope As String = "Const_HTML_Envelope"
-        Private Const Const_Regex_FileUUIDFromPath As String = "Const_Regex_FileUUIDFromPath"
+        Private Const Const_DIV_BLANKLINE_WIDTHCOMMENTS As String = "<td colspan=""20"">{0}</td>"
+        Private Const Const_DIV_DataRow_Bold As String = "<td><b>{0}</b></td>"
+        Private Const Const_Decimal_Format_Default As String = "#,##0.00"
+        Private Const Const_HTML_Body_End As String = "</tr>"
+        Private Const Const_HTML_Body_Final As String = "</table></body></html>"
+        Private Const Const_HTML_Body_Start As String = "<tr>"
+        Private Const Const_HTML_Envelope As String = "<html><body><table border=""1"" cellspacing=""0"" cellpadding=""2"">"
+        Private Shared ReadOnly Const_Regex_FileUUIDFromPath As String = Na(765734814)
         Private Const Const_Serie_SolicitudFolio As String = "Const_Serie_SolicitudFolio"
-        Private Const Const_StandardError As String = "Const_StandardError"
-        Private Const Const_radNuMatrac As String = "Const_radNuMatrac"
-        Private Const Const_td_Fol_Serie As String = "Const_td_Fol_Serie"
-        Private Const Const_td_bold As String = "Const_td_bold"
-        Private Const Const_td_gray As String = "Const_td_gray"
-        Private Const Const_tipoSerie As String = "Const_tipoSerie"
+        Private Const Const_StandardError As String = "No se pudo armar el cuerpo del correo de resultados de la importación: {0}"
+        Private Const Const_radNuMatrac As String = "<td><b>Total</b></td><td><b>Serie</b></td><td><b>Proveedor nuevo</b></td><td><b>Proveedor modificado</b></td><td><b>RFC proveedor</b></td><td><b>Folio</b></td><td><b>Clave receptor</b></td><td><b>RFC receptor</b></td><td><b>Alias receptor</b></td>"
+        Private Const Const_td_Fol_Serie As String = "<td><b>Domicilio fiscal</b></td>"
+        Private Const Const_td_bold As String = "<td><b>Nombre comercial</b></td><td><b>Razón social</b></td><td><b>Proveedor</b></td><td><b>RFC emisor</b></td><td><b>Receptor</b></td><td><b>Estatus</b></td><td><b>Mensaje</b></td>"
+        Private Const Const_td_gray As String = "<td bgcolor=""#D3D3D3""><b>Folio</b></td>"
+        Private Const Const_tipoSerie As String = "<td><b>Calle receptor</b></td>"
         Private Const ERROR_CODE_NUMBER_CUSTOMER_NOT_VALIDATED As String = "ERROR_CODE_NUMBER_CUSTOMER_NOT_VALIDATED"
         Private Const ERROR_CODE_NUMBER_FICHERO_NO_ENCONTRADO As String = "ERROR_CODE_NUMBER_FICHERO_NO_ENCONTRADO"
         Private Const ERROR_CODE_NUMBER_NH_65 As String = "ERROR_CODE_NUMBER_NH_65"
@@ -70,6 +73,40 @@ Namespace BusinessLayer.Interfaces
         Private Const Serie As String = "Serie"
 
         Private et As LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_ImportCFDXMLDAO
+
+        ''' <summary>
+        ''' The cells of one supplier's row (CreateHTMLResultBody opens the row and fills the [&amp;STR_...] marks): the
+        ''' CFD's data, then one cell per check, coloured by the check's flag.
+        ''' </summary>
+        Private Shared Function Const_Div_DataRow_BodyTemplate() As String
+            Return DataRowCells(True, False) & "</tr>"
+        End Function
+
+        ''' <summary>The carta porte layout: the folio's cell, and no cell for the receiver's street.</summary>
+        Private Shared Function Const_Div_DataRow_BodyTemplate_CartaPorte() As String
+            Return DataRowCells(False, True) & "</tr>"
+        End Function
+
+        ''' <summary>The layout when suppliers get the adjusted answers (CLS_NHConfig_Info.AdjustMessajes): the CFD and its answer, no checks.</summary>
+        Private Shared Function Const_Div_DataRow_BodyTemplate_For_Adjust_SupplierEMAIL() As String
+            Return "<td>[&STR_EMISOR]</td><td>[&STR_EMISORRFC]</td><td>[&STR_SERIE]</td><td>[&STR_UUID]</td><td align=""right"">[&STR_TOTAL]</td><td>[&STR_STATUSMSG]</td><td>[&STR_MSG]</td></tr>"
+        End Function
+
+        Private Shared Function DataRowCells(ByVal WithStreet As Boolean, ByVal WithFolio As Boolean) As String
+            Dim Cells As New StringBuilder("<td>[&STR_STATUSMSG]</td><td>[&STR_MSG]</td><td>[&STR_EMISOR]</td><td>[&STR_EMISORRFC]</td>")
+            If WithFolio Then Cells.Append("<td>[&STR_FOLIO]</td>")
+            Cells.Append("<td>[&STR_SERIE]</td><td>[&STR_UUID]</td><td>[&STR_METODOPAGO]</td><td>[&STR_FORMAPAGO]</td><td align=""right"">[&STR_TOTAL]</td>")
+            Dim Checks As New List(Of String()) From {
+                New String() {"[&STR_COLOR1]", "[&STR_COLORCLAVEP]"}, New String() {"[&STR_COLOR2]", "[&STR_COLORCLAVEU]"},
+                New String() {"[&STR_COLOR3]", "[&STR_COLORNOIDENTIF]"}, New String() {"[&STR_COLOR4]", "[&STR_COLORCANTIDAD]"},
+                New String() {"[&STR_COLOR5]", "[&STR_COLORUNIDAD]"}, New String() {"[&STR_COLOR_RFCR]", "[&STR_COLORDESCRIPCION]"},
+                New String() {"[&STR_COLOR6]", "[&STR_COLORVALORU]"}}
+            If WithStreet Then Checks.Add(New String() {"[&STR_COLOR_RE_CALLE]", "[&STR_COLORDESCUENTOS]"})
+            For Each Check In Checks
+                Cells.AppendFormat("<td bgcolor=""{0}""><font color=""{1}"">&#9679;</font></td>", Check(0), Check(1))
+            Next
+            Return Cells.Append("<td>[&STR_DOMICILIO_FISCAL]</td>").ToString()
+        End Function
 
 #Region "Methods: Implementation"
 

@@ -85,7 +85,7 @@ Namespace BusinessLayer.Interfaces
 									' error is swallowed.
 									If Not gGeneralConfig.ValInterna Is Nothing AndAlso gGeneralConfig.ValInterna <> "Sin Validación Externa" AndAlso gGeneralConfig.ValInterna <> "ONESOURCE" AndAlso gGeneralConfig.ValInterna <> String.Empty Then
 										Dim lstProceduresDb As List(Of CLS_ProceduresDbInfo) = New List(Of CLS_ProceduresDbInfo)
-										lstProceduresDb = New CLS_ProceduresDbBAL().GetEntityLists("0")
+										lstProceduresDb = New CLS_ProceduresDbBAL().GetEntityLists("ValInterna")
 
 										Dim oHash As New Hashtable
 										Dim PHash As New Hashtable
