@@ -9,16 +9,19 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
 
 Namespace BusinessLayer
     Partial Public Class CLS_ComprobanteBAL
-        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-        Private Const DataTypeDecimal As String = "DataTypeDecimal"
-        Private Const DataTypeString As String = "DataTypeString"
+        ' Constants this class reads whose declarations the first commit lacks. Types, CFDI versions, the operation's
+        ' filter, the temporary folder (the one eFacturas sets), the received CFDs' series, the SendGrid server and the
+        ' customs table (the one GetBookDetailInfoAduanera creates) hold the values their uses need; the ones still
+        ' holding their own name stand nowhere in the repository (README, eFacturasCore).
+        Private Const DataTypeDecimal As String = "System.Decimal"
+        Private Const DataTypeString As String = "System.String"
         Private Const DefaultNomenclaturaFolioBanco As String = "DefaultNomenclaturaFolioBanco"
         Private Const FD_Comprobante_Observaciones As String = "FD_Comprobante_Observaciones"
         Private Const FD_Maestra As String = "FD_Maestra"
-        Private Const FacturasRecibidasSerie As String = "FacturasRecibidasSerie"
-        Private Const gCFD32 As String = "gCFD32"
-        Private Const gCFDI33 As String = "gCFDI33"
-        Private Const gCFDI40 As String = "gCFDI40"
+        Private Const FacturasRecibidasSerie As String = CLS_ReceivedComprobanteBAL.DefaultSerie
+        Private Const gCFD32 As String = "3.2"
+        Private Const gCFDI33 As String = "3.3"
+        Private Const gCFDI40 As String = "4.0"
         Private Const lcDigitalSeal As String = "lcDigitalSeal"
         Private Const lcEmisorClave As String = "lcEmisorClave"
         Private Const lcIsCancelled As String = "lcIsCancelled"
@@ -26,7 +29,7 @@ Namespace BusinessLayer
         Private Const lcRegimenFiscal As String = "lcRegimenFiscal"
         Private Const lc_BookDetailTableName As String = "lc_BookDetailTableName"
         Private Const lc_CertificateSerialNumber As String = "lc_CertificateSerialNumber"
-        Private Const lc_DefaultTempDirName As String = "lc_DefaultTempDirName"
+        Private Const lc_DefaultTempDirName As String = "\_tmp\"
         Private Const lc_EmisorRFC As String = "lc_EmisorRFC"
         Private Const lc_FechaTimbrado As String = "lc_FechaTimbrado"
         Private Const lc_FolioApprovalNumber As String = "lc_FolioApprovalNumber"
@@ -34,25 +37,25 @@ Namespace BusinessLayer
         Private Const lc_FolioNumber As String = "lc_FolioNumber"
         Private Const lc_FolioSeries As String = "lc_FolioSeries"
         Private Const lc_HeaderTableName As String = "lc_HeaderTableName"
-        Private Const lc_HeaderWHERECondition As String = "lc_HeaderWHERECondition"
+        Private Const lc_HeaderWHERECondition As String = "NUM_DOC = {0}"
         Private Const lc_InvoiceDate As String = "lc_InvoiceDate"
-        Private Const lc_NameAduanera As String = "lc_NameAduanera"
+        Private Const lc_NameAduanera As String = "AduaneraDetalle"
         Private Const lc_OperationId As String = "lc_OperationId"
         Private Const lc_ReceptorRfc As String = "lc_ReceptorRfc"
         Private Const lc_TempReportDataSourceTemplate As String = "lc_TempReportDataSourceTemplate"
         Private Const lc_ToTax As String = "lc_ToTax"
         Private Const lc_TokenSeparator As String = "lc_TokenSeparator"
         Private Const lc_UUID As String = "lc_UUID"
-        Private Const lc_Version As String = "lc_Version"
-        Private Const lc_Version20 As String = "lc_Version20"
-        Private Const lc_Version22 As String = "lc_Version22"
-        Private Const lc_Versión33 As String = "lc_Versión33"
+        Private Const lc_Version As String = "Version"
+        Private Const lc_Version20 As String = "2.0"
+        Private Const lc_Version22 As String = "2.2"
+        Private Const lc_Versión33 As String = "3.3"
         Private Const lc_subTotal As String = "lc_subTotal"
         Private Const lc_textLetraTotal As String = "lc_textLetraTotal"
         Private Const lc_txtcodigo As String = "lc_txtcodigo"
         Private Const lc_txtdescq As String = "lc_txtdescq"
         Private Const lc_txtinfo2 As String = "lc_txtinfo2"
-        Private Const strSG As String = "strSG"
+        Private Shared ReadOnly strSG As String = LORVAVEX.EVRERA.BusinessLayer.CLS_Email.LorvavexSmtpServer
 
         ''' <summary>
         ''' Returns the match the DAO finds by series and folio, or Nothing when there is none.
