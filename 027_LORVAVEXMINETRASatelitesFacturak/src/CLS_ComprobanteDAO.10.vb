@@ -5,7 +5,10 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 
 Partial Public Class CLS_ComprobanteDAO
     Inherits CLS_BaseDataObject
-    ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+    ' Constants this class reads whose declarations the first commit lacks. Messages, the union of the books' queries,
+    ' the folio table the queries name, the text columns' type, the books of the users' series and branches and the
+    ' book database's connection hold the values their uses need; the ones still holding their own name (queries and
+    ' their parts, books, columns) stand nowhere in the repository (README, eFacturasCore).
     Private Const ADD_WHERE As String = "ADD_WHERE"
     Private Const BID_REPLACE As String = "BID_REPLACE"
     Private Const Book_CFDIRemitenteDestinatario As String = "Book_CFDIRemitenteDestinatario"
@@ -20,7 +23,11 @@ Partial Public Class CLS_ComprobanteDAO
     Private Const COMPROBANTE_DETALLE_FILTRO_SERIE_ENLAZADO As String = "COMPROBANTE_DETALLE_FILTRO_SERIE_ENLAZADO"
     Private Const COMPROBANTE_DETALLE_FILTRO_SUCURSAL_ENLAZADO As String = "COMPROBANTE_DETALLE_FILTRO_SUCURSAL_ENLAZADO"
     Private Const COMPROBANTE_FILTRO_ENLAZADO_BOOK As String = "COMPROBANTE_FILTRO_ENLAZADO_BOOK"
-    Private Const CONN_STRING_BOOK As String = "CONN_STRING_BOOK"
+    Private Shared ReadOnly Property CONN_STRING_BOOK As String
+        Get
+            Return LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_BOOK
+        End Get
+    End Property
     Private Const CREATE_JOIN As String = "CREATE_JOIN"
     Private Const CREATE_JOIN_ON As String = "CREATE_JOIN_ON"
     Private Const DELETE_FROM_MINETRA_CURRENTBOOKS As String = "DELETE_FROM_MINETRA_CURRENTBOOKS"
@@ -35,13 +42,13 @@ Partial Public Class CLS_ComprobanteDAO
     Private Const MgsWhere_OP_ID As String = "MgsWhere_OP_ID"
     Private Const MsgAnd_FolioNumber As String = "MsgAnd_FolioNumber"
     Private Const MsgAnd_Serie As String = "MsgAnd_Serie"
-    Private Const MsgErrorGeneral As String = "MsgErrorGeneral"
-    Private Const MsgErrorGeneralByUUID As String = "MsgErrorGeneralByUUID"
-    Private Const MsgErrorGeneralFindById As String = "MsgErrorGeneralFindById"
-    Private Const MsgErrorGeneralFindById_Date As String = "MsgErrorGeneralFindById_Date"
-    Private Const MsgErrorGeneral_NoControl As String = "MsgErrorGeneral_NoControl"
-    Private Const MsgErrorGeneral_OPID As String = "MsgErrorGeneral_OPID"
-    Private Const MsgErrorTableNoExists As String = "MsgErrorTableNoExists"
+    Private Const MsgErrorGeneral As String = "No se pudo obtener el comprobante: {0}"
+    Private Const MsgErrorGeneralByUUID As String = "No se pudo obtener el comprobante por su UUID: {0}"
+    Private Const MsgErrorGeneralFindById As String = "No se pudo obtener el comprobante por su Id: {0}"
+    Private Const MsgErrorGeneralFindById_Date As String = "No se pudo obtener el comprobante por su fecha: {0}"
+    Private Const MsgErrorGeneral_NoControl As String = "No se pudo obtener el comprobante por su número de control: {0}"
+    Private Const MsgErrorGeneral_OPID As String = "No se pudo obtener el comprobante de la operación: {0}"
+    Private Const MsgErrorTableNoExists As String = "No existe la tabla del libro {0}"
     Private Const MsgGetAllBooks As String = "MsgGetAllBooks"
     Private Const MsgGetAllBooksByDate As String = "MsgGetAllBooksByDate"
     Private Const MsgGetComprobanteByIdFiscal As String = "MsgGetComprobanteByIdFiscal"
@@ -51,11 +58,11 @@ Partial Public Class CLS_ComprobanteDAO
     Private Const MsgGetComprobante_By_Folio_Concentrador As String = "MsgGetComprobante_By_Folio_Concentrador"
     Private Const MsgGetComprobante_By_UUID As String = "MsgGetComprobante_By_UUID"
     Private Const MsgGetComprobante_By_UUID_Books As String = "MsgGetComprobante_By_UUID_Books"
-    Private Const MsgParametroFolioNumberNoNull As String = "MsgParametroFolioNumberNoNull"
-    Private Const MsgParametroNoControlNull As String = "MsgParametroNoControlNull"
+    Private Const MsgParametroFolioNumberNoNull As String = "El número de folio del comprobante es obligatorio"
+    Private Const MsgParametroNoControlNull As String = "El número de control del comprobante es obligatorio"
     Private Const MsgSelectComprobante As String = "MsgSelectComprobante"
     Private Const MsgSelectComprobanteSerieFolio As String = "MsgSelectComprobanteSerieFolio"
-    Private Const MsgUnionAll As String = "MsgUnionAll"
+    Private Const MsgUnionAll As String = "UNION ALL"
     Private Const MsgWhere_N_Control As String = "MsgWhere_N_Control"
     Private Const MsgWhere_UUID As String = "MsgWhere_UUID"
     Private Const NFE_COLUMN_BOOKID As String = "NFE_COLUMN_BOOKID"
@@ -68,15 +75,15 @@ Partial Public Class CLS_ComprobanteDAO
     Private Const QUERY_SELECT_TABLES_BY_PERIOD As String = "QUERY_SELECT_TABLES_BY_PERIOD"
     Private Const QueryComprobanteCadenaModeloBook2 As String = "QueryComprobanteCadenaModeloBook2"
     Private Const SELECT_ALL As String = "SELECT_ALL"
-    Private Const SERIES_BOOKNAME As String = "SERIES_BOOKNAME"
+    Private Const SERIES_BOOKNAME As String = DataLayer.CLS_UserSerieDAO.m_BookNamePrefix
     Private Const SQLQUERY_GetCOMPFieldsList As String = "SQLQUERY_GetCOMPFieldsList"
     Private Const SQLQUERY_GetCOMPFieldsListByDateRange As String = "SQLQUERY_GetCOMPFieldsListByDateRange"
     Private Const SQLQUERY_GetCOMPFromChuck As String = "SQLQUERY_GetCOMPFromChuck"
     Private Const SQLQUERY_GetCOMPFromSerieAndFolio As String = "SQLQUERY_GetCOMPFromSerieAndFolio"
     Private Const SQLQUERY_GetCOMPFromUUID As String = "SQLQUERY_GetCOMPFromUUID"
     Private Const SQLQUERY_GetComprobanteByBookIdNumDoc As String = "SQLQUERY_GetComprobanteByBookIdNumDoc"
-    Private Const SQL_Text As String = "SQL_Text"
-    Private Const SUCURSALES_BOOKNAME As String = "SUCURSALES_BOOKNAME"
+    Private Const SQL_Text As String = " VARCHAR(MAX)"
+    Private Const SUCURSALES_BOOKNAME As String = DataLayer.CLS_UserSucursalDAO.m_BookNamePrefix
     Private Const TBL_CFDi_FACTURAK As String = "TBL_CFDi_FACTURAK"
     Private Const TableName_ComprobanteConceptos As String = "TableName_ComprobanteConceptos"
     Private Const TableName_ComprobanteDoctoRelacionado As String = "TableName_ComprobanteDoctoRelacionado"
@@ -86,7 +93,7 @@ Partial Public Class CLS_ComprobanteDAO
     Private Const cTipoComprobanteId As String = "cTipoComprobanteId"
     Private Const gBook As String = "gBook"
     Private Const gFieldTableID As String = "gFieldTableID"
-    Private Const gNameFolioTable As String = "gNameFolioTable"
+    Private Const gNameFolioTable As String = "NSF042_FOLIO"
     Private Const gSQLOrderBy As String = "gSQLOrderBy"
     Private Const gSQLSeparateQuery As String = "gSQLSeparateQuery"
     Private Const sqlcons9 As String = "sqlcons9"
