@@ -63,14 +63,16 @@ Namespace BusinessLayer.Interfaces
         Private Const ERROR_CODE_NUMBER_RFC_RECEPTOR_NF As String = "ERROR_CODE_NUMBER_RFC_RECEPTOR_NF"
         Private Const ERROR_CODE_NUMBER_VALIDATED As String = "ERROR_CODE_NUMBER_VALIDATED"
         Private Const ErrorCodeNumber As String = "ErrorCodeNumber"
-        Private Const Folio As String = "Folio"
-        Private Const Id As String = "Id"
+        ' The queue row's columns as ImportCFDs (CLS_ImportCFDBAL.2) names them for the same uses: the XML's text and
+        ' version (LoadComprobante2's arguments), the row's key (ValInterna's) and the receiver's RFC.
+        Private Const Folio As String = "XML_CONTENT_COLUMN"
+        Private Const Id As String = "strcodigo"
         Private Const NH_ERROR_IMG_FILE As String = "NH_ERROR_IMG_FILE"
         Private Const PENDING_APPROVAL_ERROR As String = "PENDING_APPROVAL_ERROR"
-        Private Const ReceptorRFC As String = "ReceptorRFC"
+        Private Const ReceptorRFC As String = "importrfcrec"
         Private Const SUPPLIER_VAL_INT_COMPANY As String = "SUPPLIER_VAL_INT_COMPANY"
         Private Const SUPPLIER_VAL_INT_CUSTOMER As String = "SUPPLIER_VAL_INT_CUSTOMER"
-        Private Const Serie As String = "Serie"
+        Private Const Serie As String = "importfaproteo"
 
         Private et As LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_ImportCFDXMLDAO
 

@@ -7,8 +7,8 @@ Namespace BusinessLayer.Interfaces
     ''' </summary>
     Partial Public Class CLS_ImportCFDBAL
 
-        ''' <summary>The import row's column that holds the CFD's file path.</summary>
-        Private Const FileName As String = ConstantsXML.XMLFileCol
+        ''' <summary>The import row's column that holds the CFD's file path (the one ImportCFDs writes and loads the XML from).</summary>
+        Private Const FileName As String = "ToteServer"
 
         ''' <summary>True when the PDF's text holds the company's name (case and surrounding spaces ignored).</summary>
         Private Function PdfContainRazonSocial(ByVal PdfPath As String, ByVal RazonSocial As String) As Boolean
