@@ -367,12 +367,12 @@ Public Class CLS_ReceivedComprobanteBAL
             CLS_ImportCFDBAL.CreateImportCFDXMLTable()
 
             Dim reportBAL As New CLS_ReportBAL
-            Dim report As CLS_ReportInfo = reportBAL.GetReport(CLS_ImportCFDBAL.ImportComprobanteReport)
+            Dim report As CLS_ReportInfo = reportBAL.GetReport(ImportReport)
             ' Registered only when missing, so later changes to the SQL or questions here do not
             ' reach an existing report.
             If report Is Nothing OrElse report.Id = 0 Then
                 report = New CLS_ReportInfo
-                report.Name = CLS_ImportCFDBAL.ImportComprobanteReport
+                report.Name = ImportReport
                 report.Description = "Reporte de resultados de importación de comprobantes recibidos."
                 report.ReportType = CLS_ReportInfo.eReportType.SQLStatement
                 ' BETWEEN includes both ends. The two questions below supply @Desde and @Hasta,

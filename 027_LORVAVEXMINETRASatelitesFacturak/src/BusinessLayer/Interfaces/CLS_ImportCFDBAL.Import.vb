@@ -9,9 +9,6 @@ Namespace BusinessLayer.Interfaces
     ''' </summary>
     Partial Public Class CLS_ImportCFDBAL
 
-        ''' <summary>Name of the report of the received CFDs' import results, which the received CFDs' business class registers.</summary>
-        Public Const ImportComprobanteReport As String = CLS_ReceivedComprobanteBAL.ImportReport
-
         ''' <summary>The suppliers' catalogue (CoreFoundation's suppliers book), loaded once per import run.</summary>
         Private m_Suppliers As List(Of CLS_SupplierInfo)
 
