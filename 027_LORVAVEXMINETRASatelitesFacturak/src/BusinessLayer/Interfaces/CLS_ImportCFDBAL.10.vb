@@ -9,8 +9,9 @@ Imports UTILS = LORVAVEX.EVRERA.UTILS
 Namespace BusinessLayer.Interfaces
     Partial Public Class CLS_ImportCFDBAL
         ' Constants this class reads whose declarations the first commit lacks. The mail's markup and formats are
-        ' written from their uses below (cells in the order of the detail rows); the ones still holding their own
-        ' name stand nowhere in the repository (README, eFacturasCore).
+        ' written from their uses below (cells in the order of the detail rows), and two error codes carry their
+        ' number in their name; the ones still holding their own name stand nowhere in the repository (README,
+        ' eFacturasCore).
         Private Const CUSTOMER_NOT_VALIDATED As String = "CUSTOMER_NOT_VALIDATED"
         Private Const ComprobanteExterno As String = "ComprobanteExterno"
         Private Const Const_Campo_CFD_ReceptorAliasName As String = "Const_Campo_CFD_ReceptorAliasName"
@@ -58,8 +59,8 @@ Namespace BusinessLayer.Interfaces
         Private Const Const_tipoSerie As String = "<td><b>Calle receptor</b></td>"
         Private Const ERROR_CODE_NUMBER_CUSTOMER_NOT_VALIDATED As String = "ERROR_CODE_NUMBER_CUSTOMER_NOT_VALIDATED"
         Private Const ERROR_CODE_NUMBER_FICHERO_NO_ENCONTRADO As String = "ERROR_CODE_NUMBER_FICHERO_NO_ENCONTRADO"
-        Private Const ERROR_CODE_NUMBER_NH_65 As String = "ERROR_CODE_NUMBER_NH_65"
-        Private Const ERROR_CODE_NUMBER_OC_64 As String = "ERROR_CODE_NUMBER_OC_64"
+        Private Const ERROR_CODE_NUMBER_NH_65 As String = "65"
+        Private Const ERROR_CODE_NUMBER_OC_64 As String = "64"
         Private Const ERROR_CODE_NUMBER_RFC_RECEPTOR_NF As String = "ERROR_CODE_NUMBER_RFC_RECEPTOR_NF"
         Private Const ERROR_CODE_NUMBER_VALIDATED As String = "ERROR_CODE_NUMBER_VALIDATED"
         Private Const ErrorCodeNumber As String = "ErrorCodeNumber"
