@@ -42,7 +42,7 @@ Namespace BusinessLayer.Interfaces
         Private Const Const_Color_HEX_LatestVersion As String = "Const_Color_HEX_LatestVersion"
         Private Const Const_Color_HEX_Letter_DarkBlue As String = "#00008B"
         Private Const Const_Color_HEX_Letter_LatestVersion As String = "Const_Color_HEX_Letter_LatestVersion"
-        Private Const Const_DIV_BLANKLINE_WIDTHCOMMENTS As String = "<td colspan=""20"">{0}</td>"
+        Private Const Const_DIV_BLANKLINE_WIDTHCOMMENTS As String = "<td colspan=""18"">{0}</td>"
         Private Const Const_DIV_DataRow_Bold As String = "<td><b>{0}</b></td>"
         Private Const Const_Decimal_Format_Default As String = "#,##0.00"
         Private Const Const_HTML_Body_End As String = "</tr>"
