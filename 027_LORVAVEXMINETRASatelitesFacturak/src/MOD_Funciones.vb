@@ -11,6 +11,8 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Common.EntityObjects
 Public Module MOD_Funciones
     ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
     Private Const WITH_UPDATE_CLAUSE As String = "WITH_UPDATE_CLAUSE"
+    ''' <summary>The hub's configuration book (the one CLS_ConcentradorDAO reads).</summary>
+    Public Const BookConcentrador As String = DataLayer.Interfaces.CLS_ConcentradorDAO.BookName
 
     Public Function GetHeaderTableNameConcentrador(ByVal BookName As String, ByVal conString As String) As String
 

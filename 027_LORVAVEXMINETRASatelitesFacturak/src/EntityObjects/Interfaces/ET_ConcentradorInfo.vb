@@ -42,7 +42,7 @@ Namespace EntityObjects.Interfaces
             Id = 0
             claveSucursal = String.Empty
             idProyectoRaiz = 0
-            fechaProceso = CDate("Now")
+            fechaProceso = Now
         End Sub
         '''' <summary>
         '''' LLAVE PRIMARIA Y AUTOINCREMENT
