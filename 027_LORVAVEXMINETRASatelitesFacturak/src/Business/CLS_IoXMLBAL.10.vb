@@ -724,7 +724,7 @@ Namespace Business
                                         ' across batches, so rows from earlier batches are
                                         ' included.
                                         For Each r1 As DataRow In dtNomina.Rows
-                                            Me.ValidaEstatusSATnvaRutinaG(r1)
+                                            Me.CambiarEstatusAnteriorSAT(r1)
                                         Next
                                     End If
                                 End If

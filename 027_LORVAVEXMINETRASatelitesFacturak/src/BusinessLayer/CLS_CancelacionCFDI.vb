@@ -1582,7 +1582,7 @@ Public Class CLS_CancelacionCFDI
                     ' connection, and only after ConnectionString is set does the second check run
                     ' against the project connection.
                     .ConnectionString = lConnectionString
-                    lIsLoadedRecepcionDePagos = .ChkifBookExists(Complementos.Pago.CLS_RecepcionDePagos.BookName)
+                    lIsLoadedRecepcionDePagos = .ChkifBookExists(CLS_RecepcionPagosDAO.BookName)
                 End With
                 Dim lComprobanteInfo As CLS_ComprobanteInfo
                 Dim lgMaestraInfo As Entity.CLS_gMaestraInfo
