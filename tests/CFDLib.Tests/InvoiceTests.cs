@@ -252,5 +252,36 @@ namespace CFDLib.Tests
             Assert.Equal("SHA256", handler.ValidateData(certificateFile, chain, seal));
             Assert.Equal(string.Empty, handler.ValidateData(certificateFile, chain.Replace("15", "16"), seal));
         }
+            [Fact]
+        public void RetencionIsBuiltWithItsComplementAndSealed()
+        {
+            TestCertificate csd = new TestCertificate(2048, Number, DateTime.Now.AddYears(1));
+            CertificateInfo info;
+            string keyFile = csd.Import(out info);
+            Entities.Retenciones.RetencionesEntity retencion = new Entities.Retenciones.RetencionesEntity
+            {
+                Retenciones = new Entities.Retenciones.BaseRetencionEntity { Version = "1.0", FechaExp = DateTime.Now.AddMinutes(-1), CveRetenc = "14" },
+                Emisor = new Entities.Retenciones.EmisorEntity { RFCEmisor = "AAA010101AAA", NomDenRazSocE = "EMPRESA  DE PRUEBA" },
+                Receptor = new Entities.Retenciones.ReceptorEntity { Nacional = new Entities.Retenciones.RNacionalEntity { RFCRecep = "XAXX010101000" } },
+                Periodo = new Entities.Retenciones.PeriodoEntity { MesIni = 1, MesFin = 12, Ejerc = 2020 },
+                Totales = new Entities.Retenciones.TotalesEntity { MontoTotOperacion = 1000m, MontoTotGrav = 1000m, MontTotRet = 100m },
+                Complementos = new List<Entities.Retenciones.Complemento.IComplementoEntity>
+                {
+                    new Entities.Retenciones.Complemento.DividendosEntity { Version = "1.0", DividOUtil = new Entities.Retenciones.Complemento.DividOUtilEntity { CveTipDivOUtil = "01" } }
+                }
+            };
+
+            CfdEntity cfd = new RetencionHandler().GeneraFacturaEx(Certificado(info), new FoliosEntity { Serie = "R", NextFolio = 7 }, retencion, keyFile, null,
+                new ConfiguracionEntity { SellarComprobante = true, CantidadDecimalesEnCFD = 2 });
+
+            Assert.StartsWith("||1.0|7|", cfd.CadenaOriginal);
+            Assert.Contains("|14|AAA010101AAA|EMPRESA DE PRUEBA|Nacional|XAXX010101000|1|12|2020|1000.00|1000.00|0.00|100.00|1.0|01|", cfd.CadenaOriginal);
+            Assert.True(SealVerifies(csd, cfd.CadenaOriginal, cfd.Sello, new SHA256CryptoServiceProvider()));
+            XmlDocument xml = new XmlDocument();
+            xml.LoadXml(cfd.CFDXML);
+            Assert.Equal(cfd.Sello, xml.DocumentElement.GetAttribute("Sello"));
+            Assert.Equal(Number, xml.DocumentElement.GetAttribute("NumCert"));
+            Assert.Equal(1, xml.GetElementsByTagName("DividOUtil", RetencionHandler.RetencionesNamespace + "/dividendos").Count);
+        }
     }
 }
