@@ -87,6 +87,19 @@ Partial Public Class CLS_ComprobanteDAO
         End Try
     End Function
 
+    ''' <summary>
+    ''' The month's invoices of a book with their cancellations: Params holds the book's table, the
+    ''' cancellations' table, the year and the month.
+    ''' </summary>
+    Private Function GetCheckComprobantesSQL(ByVal Params() As String) As String
+        Dim sql As New StringBuilder
+        sql.AppendLine(String.Format("DECLARE @ANIO INT = {0}", CInt(Params(2))))
+        sql.AppendLine(String.Format("DECLARE @MES INT = {0}", CInt(Params(3))))
+        sql.AppendLine(String.Format("SELECT H.*, C.* FROM [{0}] H LEFT JOIN [{1}] C ON C.UUID = H.UUID", Params(0), Params(1)))
+        sql.AppendLine("WHERE YEAR(H.FECHA_EMISION) = @ANIO AND MONTH(H.FECHA_EMISION) = @MES")
+        Return sql.ToString
+    End Function
+
     Public Function GetComprobantesTable(ByVal FechaInicial As Date, ByVal FechaFinal As Date, ByVal Direccion As CLS_ComprobanteInfo.eCFDDirection) As DataTable
         Dim Query As String
         Dim QLibros As String = String.Empty

@@ -27,7 +27,7 @@ Partial Public Class CLS_ComprobanteDAO
             If gGeneralConfig.IdSINFProject Then
                 CamposClientes = "cu_ClienteRFC"
             Else
-                If PROCNASA.GLOBAL.CONFIG.DbSystem = DbSystemType.SQLServer Then
+                If SystemDbType = DbSystemType.SQLServer Then
                     CamposClientes = "ISNULL(ISNULL(cu_RazonSocial,cu_Nombre),'') +ISNULL(cu_ApellidoPaterno,'')+ ' ' + ISNULL(cu_ApellidoMaterno,'')"
                 Else
                     CamposClientes = "NVL(NVL(NVL(NVL(TO_CHAR(cu_RazonSocial),TO_CHAR(cu_Nombre)),' '),' ')+NVL(cu_ApellidoPaterno,' ')+ ' ' + NVL(cu_ApellidoMaterno,' '),' ')"
@@ -91,7 +91,7 @@ Partial Public Class CLS_ComprobanteDAO
             If gGeneralConfig.IdSINFProject Then
                 CamposClientes = "cu_ClienteRFC"
             Else
-                If PROCNASA.GLOBAL.CONFIG.DbSystem = DbSystemType.SQLServer Then
+                If SystemDbType = DbSystemType.SQLServer Then
                     CamposClientes = "ISNULL(ISNULL(cu_RazonSocial,cu_Nombre),'') +ISNULL(cu_ApellidoPaterno,'')+ ' ' + ISNULL(cu_ApellidoMaterno,'')"
                 Else
                     CamposClientes = "NVL(NVL(NVL(NVL(TO_CHAR(cu_RazonSocial),TO_CHAR(cu_Nombre)),' '),' ')+NVL(cu_ApellidoPaterno,' ')+ ' ' + NVL(cu_ApellidoMaterno,' '),' ')"

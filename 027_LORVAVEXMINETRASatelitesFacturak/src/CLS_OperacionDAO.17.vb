@@ -242,8 +242,8 @@ Partial Public Class CLS_OperacionDAO
             ' 0 or 1. The extra-field checks receive that count.
             Dim NumRows = CType(SqlHelper.ExecuteScalar(String.Format("SELECT Count(*) FROM sysobjects WHERE name = '{0}' AND xtype = 'U'", Replace(BookName, "'", "''")), [GLOBAL].CONFIG.SystemConnectionString), Integer)
 
-            CheckCampoAdicional(BookName, NumRows)
-            CheckCampoAdicionalPartida(BookName, NumRows)
+            AgregaCampos(BookName, NumRows)
+            AddDetailFields(BookName, NumRows)
 
         Catch ex As Exception
             Throw ex

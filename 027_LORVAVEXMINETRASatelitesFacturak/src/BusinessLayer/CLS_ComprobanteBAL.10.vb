@@ -533,7 +533,7 @@ Namespace BusinessLayer
                                     AduanaraDetailTable.TableName = lc_NameAduanera
                                     DataSource.Tables.Add(AduanaraDetailTable)
 
-                                    DataSource = CalculateTaxes(DataSource)
+                                    DataSource = CalcularCampos_Old(DataSource)
 
                                     DataSource = SetIvaTasaReal(DataSource)
 

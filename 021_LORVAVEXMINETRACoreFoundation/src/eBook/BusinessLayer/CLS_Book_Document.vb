@@ -59,6 +59,16 @@ Namespace eBook.BusinessLayer
         End Sub
 
         ''' <summary>
+        ''' Loads the document with that number, keeping only the header and the lines that also
+        ''' meet their condition (SQL over the table's columns); an empty condition keeps them all.
+        ''' </summary>
+        Public Sub SetNumDocto(ByVal DocumentNumber As Integer, ByVal HeaderCondition As String, ByVal DetailCondition As String)
+            Load(HeaderTable, DetailTable, DocumentNumber, HeaderCondition, DetailCondition)
+            NumDocto = If(dtEnc.Rows.Count > 0, DocumentNumber, 0)
+            If dtEnc.Rows.Count = 0 Then dtEnc.Rows.Add(dtEnc.NewRow())
+        End Sub
+
+        ''' <summary>
         ''' Takes a copy of a document of another book (or of this one) as a new document of this
         ''' book: the copy has no number until it is saved.
         ''' </summary>
@@ -69,10 +79,10 @@ Namespace eBook.BusinessLayer
             NumDocto = 0
         End Sub
 
-        Private Sub Load(ByVal Header As String, ByVal Detail As String, ByVal DocumentNumber As Integer)
-            dtEnc = GetTable(Connection, String.Format("SELECT * FROM [{0}] WHERE [{1}] = @p0", Header, DocumentNumberField), DocumentNumber)
+        Private Sub Load(ByVal Header As String, ByVal Detail As String, ByVal DocumentNumber As Integer, Optional ByVal HeaderCondition As String = "", Optional ByVal DetailCondition As String = "")
+            dtEnc = GetTable(Connection, String.Format("SELECT * FROM [{0}] WHERE [{1}] = @p0{2}", Header, DocumentNumberField, If(String.IsNullOrEmpty(HeaderCondition), "", " AND (" & HeaderCondition & ")")), DocumentNumber)
             dtEnc.TableName = Header
-            dtDet = GetTable(Connection, String.Format("SELECT * FROM [{0}] WHERE [{1}] = @p0 ORDER BY [{2}]", Detail, DocumentNumberField, LineNumberField), DocumentNumber)
+            dtDet = GetTable(Connection, String.Format("SELECT * FROM [{0}] WHERE [{1}] = @p0{3} ORDER BY [{2}]", Detail, DocumentNumberField, LineNumberField, If(String.IsNullOrEmpty(DetailCondition), "", " AND (" & DetailCondition & ")")), DocumentNumber)
             dtDet.TableName = Detail
         End Sub
 
