@@ -866,7 +866,7 @@ Salir:
             ' database that already has it does not fail. The Replace matches the script's header
             ' text exactly; if that header changes spacing, case or wording, nothing is replaced
             ' and the CREATE fails on the existing procedure.
-            If SqlHelper.StoreProcedureExists("[conta$dbo].[WEB_FACTURA_CANCELACION_LISTAR]") Then
+            If SqlHelper.StoreProcedureExists("WEB_FACTURA_CANCELACION_LISTAR") Then
                 '-------------- Ajuste para no regenerar el SP sino modificarlo ------------
                 strSP = strSP.Replace("CREATE PROCEDURE [conta$dbo].[WEB_FACTURA_CANCELACION_LISTAR]", "ALTER PROC [conta$dbo].[WEB_FACTURA_CANCELACION_LISTAR]")
                 '---------------------------------------------------------------------------
