@@ -106,7 +106,8 @@ namespace CFDLib.Bussines
         /// <summary>
         /// Cancels a withholding CFDI at Solución Factible with the CSD; returns the SAT's
         /// acknowledgement, and throws the service's message when it did not cancel (status other
-        /// than 200).
+        /// than 200). The library holds one client of that service, whose address its settings give,
+        /// for both modes.
         /// </summary>
         public string SolucionFactibleCancelarCFDIRetencion(string usuario, string password, string keyPassword, string rfcEmisor, string uuid, byte[] key, byte[] certificate, bool enProduccion)
         {
