@@ -19,7 +19,7 @@ Namespace BusinessLayer
             Return CLS_BookFields.GetBookStructure(AssemblyName, CLS_ComprobantesACancelar_DAL.BookName, "1.0.0.0",
                 {"FECHA_EMISION", "FECHA", "50"}, {"FECHA_TIMBRADO", "FECHA", "50"}, {"SERIE", "TEXTO", "25"},
                 {"FOLIO", "TEXTO", "40"}, {"RFC_EMISOR", "TEXTO", "13"}, {"RFC_RECEPTOR", "TEXTO", "13"},
-                {"UUID", "TEXTO", "36"}, {"TOTAL", "NUMERO", "18"}, {"Cancelado", "CHECK", "1"},
+                {"UUID", "TEXTO", "36"}, {"TOTAL", "NUMERO", "18"}, {"Cancelado", "SINO", "1"},
                 {"Estatus", "TEXTO", "50"}, {"EsCancelable", "TEXTO", "50"}, {"EstatusCancelacion", "TEXTO", "50"},
                 {"Acuse", "TEXTO", "4000"}, {"Observaciones", "TEXTO", "4000"})
         End Function

@@ -7,7 +7,7 @@ Namespace Business
         Public Const BookName As String = "gConf_Import_SP"
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Procedimientos de importación")
+            Return MOD_BookStructures.FromFieldNames(AssemblyName, BookName, "Procedimientos de importación", GetType(Entity.CLS_Conf_Import_SPInfo.FieldNames))
         End Function
     End Class
 End Namespace

@@ -11,7 +11,7 @@ Namespace Business
         End Enum
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
-            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Tipos de comprobante")
+            Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Tipos de comprobante", "Nombre", "Descripcion")
         End Function
 
         ''' <summary>The default records of the book; none stand in the repository, so there is nothing to add.</summary>

@@ -82,6 +82,11 @@ Namespace eBOOK.DataLayer
             For Each Field As eBook.BusinessLayer.CLS_Template_Fields In Fields
                 If Field Is Nothing Then Continue For
                 Field.TemplateId = Cve_Doc
+                ' A field given without a type is stored as text; a numeric one without its column letter takes the one after the template's last.
+                If String.IsNullOrEmpty(Field.FieldType) Then Field.FieldType = eBook.BusinessLayer.CLS_Template_Fields.DATA_TEXTO
+                If String.Equals(Field.FieldType, eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, StringComparison.OrdinalIgnoreCase) AndAlso String.IsNullOrWhiteSpace(Field.Letter) Then
+                    Field.Letter = LORVAVEX.EVRERA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(GetLastLetter(Cve_Doc))
+                End If
                 Field.Id = Field.Save(ConnString)
             Next
         End Sub

@@ -28,7 +28,7 @@ Namespace eBOOK.DataLayer
 
         ''' <summary>Field types of a template besides TEXTO, FECHA, CLAVE and NUMERO.</summary>
         Public Const Constant_FieldTime As String = "HORA"
-        Public Const Constant_FieldCheck As String = "CHECK"
+        Public Const Constant_FieldCheck As String = "SINO"
 
         ''' <summary>Columns of the table description getTableSchema returns.</summary>
         Public Const Constant_FieldColumn As String = "COLUMN_NAME"
