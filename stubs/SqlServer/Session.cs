@@ -115,7 +115,8 @@ CREATE TEMP VIEW sys_procedures AS SELECT object_id, name, type FROM sys_objects
 CREATE TEMP VIEW sys_indexes AS SELECT m.name AS name, (SELECT o.id FROM sysobjects o WHERE o.name = m.tbl_name) AS object_id FROM main.sqlite_master m WHERE m.type = 'index';
 CREATE TEMP VIEW syscolumns AS
   SELECT m.rowid AS id, p.name AS name, p.cid + 1 AS colid, p.type AS typename,
-         CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS length, CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS prec
+         CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS length, CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) AS prec,
+         1 - p.[notnull] AS isnullable
   FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view');
 CREATE TEMP VIEW sys_columns AS
   SELECT id AS object_id, name, colid AS column_id, length AS max_length FROM syscolumns;

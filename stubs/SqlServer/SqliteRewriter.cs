@@ -370,6 +370,19 @@ sealed class SqliteRewriter
                     i = close;
                     continue;
                 }
+                case "COLUMNPROPERTY":
+                {
+                    // only the property 'AllowsNull': 1 or 0, NULL when the object has no such column
+                    var args = Split(t, i + 2, close);
+                    if (args.Count != 3 || args[2].Count != 1 || !args[2][0].Text.Equals("AllowsNull", StringComparison.OrdinalIgnoreCase)) break;
+                    o.AddRange(TSqlLexer.Lex("(SELECT isnullable FROM syscolumns WHERE id = "));
+                    o.AddRange(Functions(args[0]));
+                    o.AddRange(TSqlLexer.Lex(" AND name COLLATE NOCASE = "));
+                    o.AddRange(Functions(args[1]));
+                    o.Add(new Tok(TK.Op, ")", false));
+                    i = close;
+                    continue;
+                }
                 case "COL_LENGTH":
                 {
                     // the column's declared length (0 for types without one), NULL when the table has no such column;

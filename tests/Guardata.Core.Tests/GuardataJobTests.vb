@@ -1,4 +1,4 @@
-Imports LORVAVEX.EVRERA
+﻿Imports LORVAVEX.EVRERA
 Imports LORVAVEX.EVRERA.BackgroundTask
 Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
@@ -21,12 +21,25 @@ Public Class GuardataProject
         [GLOBAL].CONFIG = Sql.Config()
         [GLOBAL].CONFIG.CONN_STRING_BOOK = [GLOBAL].CONFIG.SystemConnectionString
         [GLOBAL].gUsuario = New LORVAVEX.EVRERA.Classes.CLS_USUARIO With {.ID = 1, .Login = "admin", .Nombre = "Administrador", .Iniciales = "ADM"}
-        Dim Installer As New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Guardata()
-        Installer.ExecuteAssemblyBookStructure()
+        Call New GuardataBooks().ExecuteAssemblyBookStructure()
         Dim Company As String = New CLS_MAESTRA().GetHeaderTableName(CLS_CompaniaBAL.BookName)
         SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, '{1}', 'Empresa de pruebas')", Company, CompanyRfc),
                                   [GLOBAL].CONFIG.SystemConnectionString)
     End Sub
+
+    ''' <summary>
+    ''' Guardata's books as its installer makes them (its book step); the installer's later steps stop at
+    ''' the report scripts, which are hidden strings (README, "Hidden strings").
+    ''' </summary>
+    Private Class GuardataBooks
+        Inherits LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
+        Public Overrides Function GetAssemblyName() As String
+            Return LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Guardata.m_AssemblyName
+        End Function
+        Public Overrides Function GetDefaultBookStruct() As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)
+            Return New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Guardata().GetDefaultBookStruct()
+        End Function
+    End Class
 
     ''' <summary>A stamped CFDI 3.3 of one line of 1000 with 16 % VAT, written to a new file.</summary>
     Public Shared Function WriteCfdi(ByVal Issuer As String, ByVal Receiver As String, ByVal Uuid As String) As FileInfo

@@ -8,10 +8,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Namespace Data
 Partial Public Class CLS_gMaestraDAL
 
-    ''' <summary>
-    ''' ExisteColumna queries through this field, not ConnectionString. Both must reach the same
-    ''' database for the column check to describe the tables the procedures are created in.
-    ''' </summary>
+    ''' <summary>Nothing sets it: ExisteColumna queries through ConnectionString, the database the procedures are created in.</summary>
     Private oConn As String
     Private _Numero As Integer
 
@@ -422,7 +419,7 @@ Partial Public Class CLS_gMaestraDAL
             sqlText.AppendLine("    SELECT 0")
             sqlText.AppendLine("")
             ' The scalar is 1 or 0 and converts to True or False.
-            Dim dr As Boolean = CType(SqlHelper.ExecuteScalar(sqlText.ToString, oConn), Boolean)
+            Dim dr As Boolean = CType(SqlHelper.ExecuteScalar(sqlText.ToString, ConnectionString), Boolean)
             Return dr
 
         Catch ex As Exception
