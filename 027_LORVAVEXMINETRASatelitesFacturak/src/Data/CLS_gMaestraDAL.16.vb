@@ -109,17 +109,18 @@ Partial Public Class CLS_gMaestraDAL
         Try
             Dim ch As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim TableName As String = String.Empty
+            ' The type's values and the query as 032's copy of this member gives them.
             Select Case tipo
-                Case String.Empty
+                Case "1"
                     TableName = ch.GetHeaderTableName(Book)
-                Case String.Empty
+                Case "2"
                     TableName = ch.GetDetailTableName(Book)
-                Case String.Empty
+                Case "3"
                     TableName = Book
             End Select
             ' An empty name means no query is run.
             If Not String.IsNullOrEmpty(TableName) Then
-                Return SqlHelper.ExecuteDatatable(String.Format(String.Empty, TableName), ConnectionString, 0)
+                Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE 1=0 ", TableName), ConnectionString, 0)
             End If
         Catch ex As Exception
         End Try

@@ -71,7 +71,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
     Public Shared Function GetTemplateFields() As CLS_Template_Field_Collection
         Try
             ' Fields are added in TabIndex order, stepping by 4 from 0. Coord_Y steps by 26 from 5
-            ' (5, 31, 57, 83, 109), then jumps to 161 for NumBuscados.
+            ' (5, 31, 57, 83, 109), then jumps to 161 for Buscados.
             Dim TF As New CLS_Template_Field_Collection
             Dim CurrentFields As New CLS_Template_Fields()
 
@@ -85,7 +85,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
                    .Length = 50,
                    .isMandatory = True,
                    .TabIndex = 0,
-                   .FieldName = "FechaEjecucion",
+                   .FieldName = "Fecha_Ejecucion",
                    .Coord_X = 5,
                    .Coord_Y = 5,
                    .Width = 112
@@ -101,7 +101,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
                      .Length = 50,
                      .isMandatory = True,
                      .TabIndex = 4,
-                     .FieldName = "FechaTerminacion",
+                     .FieldName = "Fecha_Terminacion",
                      .Coord_X = 5,
                      .Coord_Y = 31,
                      .Width = 112
@@ -117,7 +117,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
                      .Length = 50,
                      .isMandatory = True,
                      .TabIndex = 8,
-                     .FieldName = "FechaInicio",
+                     .FieldName = "fecha_inicio",
                      .Coord_X = 5,
                      .Coord_Y = 57,
                      .Width = 112
@@ -133,7 +133,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
                        .Length = 50,
                        .isMandatory = True,
                        .TabIndex = 12,
-                       .FieldName = "FechaFin",
+                       .FieldName = "fecha_fin",
                        .Coord_X = 5,
                        .Coord_Y = 83,
                        .Width = 112
@@ -165,7 +165,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
               .Length = 15,
               .isMandatory = False,
               .TabIndex = 20,
-              .FieldName = "NumBuscados",
+              .FieldName = "Buscados",
               .Coord_X = 5,
               .Coord_Y = 161,
               .Width = 112
@@ -181,7 +181,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
               .Length = 15,
               .isMandatory = False,
               .TabIndex = 24,
-              .FieldName = "NumError",
+              .FieldName = "Error",
               .Coord_X = 5,
               .Coord_Y = 187,
               .Width = 112
@@ -197,7 +197,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
               .Length = 15,
               .isMandatory = False,
               .TabIndex = 28,
-              .FieldName = "NumImportados",
+              .FieldName = "Importados",
               .Coord_X = 5,
               .Coord_Y = 213,
               .Width = 112
@@ -214,7 +214,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
                         .Length = 50,
                         .isMandatory = False,
                         .TabIndex = 32,
-                        .FieldName = "FechaCreacion",
+                        .FieldName = "Fecha_Creacion",
                         .Coord_X = 5,
                         .Coord_Y = 239,
                         .Width = 112
@@ -230,7 +230,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
                        .Length = 50,
                        .isMandatory = False,
                        .TabIndex = 36,
-                       .FieldName = "RealizadoPor",
+                       .FieldName = "Realizado_Por",
                        .Coord_X = 5,
                        .Coord_Y = 265,
                        .Width = 112
@@ -279,7 +279,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
              .ActualizaChecka = True,
              .TabIndex = 48,
              .Length = 13,
-             .FieldName = "RFCEmpresa",
+             .FieldName = "Empresa",
              .Coord_X = 5,
              .Coord_Y = 343,
              .Width = 112
