@@ -1,5 +1,6 @@
 Imports System.Reflection
 Imports LORVAVEX.MINETRA.Satelites.Facturak
+Imports Books = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 
 ''' <summary>
 ''' eFacturas.exe: a command given on its command line runs behind the sign-in and the product's
@@ -20,14 +21,36 @@ Public Class ProgramTests
         Return Written
     End Function
 
+    ''' <summary>The company book alone, installed as a satellite's installer installs its books.</summary>
+    Private Class CompanyBook
+        Inherits Books.CLS_AssemblyStructure
+
+        Public Overrides Function GetAssemblyName() As String
+            Return "eFacturas"
+        End Function
+
+        Public Overrides Function GetDefaultBookStruct() As List(Of Books.CLS_BookStructure)
+            Return New List(Of Books.CLS_BookStructure) From {New Books.DefaultBooks.CLS_CompaniaBAL().GetCompanyInfoBookStructure(GetAssemblyName())}
+        End Function
+    End Class
+
     <Fact>
     Public Sub A_command_on_the_command_line_runs_for_the_signed_in_user()
-        Dim Program As String = GetType(MainRibbonForm).Assembly.Location
+        ' The code base, not the location: the runner may load a shadow copy, away from the program's libraries.
+        Dim Program As String = New Uri(GetType(MainRibbonForm).Assembly.CodeBase).LocalPath
         Dim WorkFolder As String = Path.Combine(Path.GetTempPath(), "efacturas-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(WorkFolder)
         Using StandIn As New SqlServerStandIn()
             ' The folder is named as the program names it (StartupPath & "\"), so that both find the same file.
             WriteConfig(StandIn, Path.GetDirectoryName(Program) & "\")
+            ' The company the pending invoices are looked for, in its book, as the installer makes it.
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = StandIn.Config()
+            LORVAVEX.EVRERA.GLOBAL.gUsuario = New LORVAVEX.EVRERA.Classes.CLS_USUARIO With {.ID = 1, .Login = "admin"}
+            Call New CompanyBook().ExecuteAssemblyBookStructure()
+            Dim Company As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(Books.DefaultBooks.CLS_CompaniaBAL.BookName)
+            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), StandIn.ConnectionString("System"))
+            ' The mail server and the administrator the report goes to, in the client configuration.
+            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE CONFIG99 SET SmtpServer = '127.0.0.1', SmtpPort = 25, SmtpLogin = 'facturas@example.com', SmtpPass = 'x', AdministratorEmail = 'admin@example.com'", StandIn.ConnectionString("Estuder"))
             ' OPC133: the pending invoices are looked for to send by mail; the run ends in the log.
             Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" admin admin OPC133", Program)) With {.UseShellExecute = False, .WorkingDirectory = WorkFolder}
             Using Run As Process = Process.Start(Start)

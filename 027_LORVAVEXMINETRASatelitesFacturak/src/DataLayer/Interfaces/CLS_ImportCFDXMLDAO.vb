@@ -38,9 +38,8 @@ Namespace DataLayer.Interfaces
             ProgressTable.Rows.Add(ProgressTable.NewRow)
         End Sub
 
-        ''' <summary>The form the business class uses before a direction is known: the schema in memory, no adapter.</summary>
+        ''' <summary>The form the business class uses before a direction is known: its callers use the connection alone, no table, no adapter.</summary>
         Public Sub New()
-            Call InitDAOClass()
             Me.ProgressTable = New ProgressTableDataTable
             ProgressTable.Rows.Add(ProgressTable.NewRow)
         End Sub
