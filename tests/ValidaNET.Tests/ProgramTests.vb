@@ -7,7 +7,8 @@ Imports LORVAVEX.MINETRA.Satelites.ValidaNET
 ''' </summary>
 Public Class ProgramTests
 
-    Private Shared ReadOnly Program As String = GetType(MOD_General).Assembly.Location
+    ' The build folder's program (the runner may load a shadow copy, which has no libraries beside it).
+    Private Shared ReadOnly Program As String = New Uri(GetType(MOD_General).Assembly.CodeBase).LocalPath
 
     ''' <summary>Runs ValidaNET.exe admin admin CHKAUTO on the pipe its start names (MyApplication.Server).</summary>
     Private Shared Function RunChkAuto() As String

@@ -79,9 +79,20 @@ Namespace eBOOK.DataLayer
 
         Public Sub VerifyTemplateFields(ByVal ConnString As String, ByVal Fields As eBook.BusinessLayer.CLS_Template_Fields(), ByVal byCheckaModule As Boolean)
             If Fields Is Nothing Then Exit Sub
+            ' A field given no type is text, the engine's default type (as CheckFieldType gives it); a number
+            ' field given no letter takes the next after the last of the template and of these fields, as the
+            ' satellites give their added number fields theirs (GetLastLetter, GetNextLetter).
+            Dim Letter As String = Nothing
             For Each Field As eBook.BusinessLayer.CLS_Template_Fields In Fields
                 If Field Is Nothing Then Continue For
                 Field.TemplateId = Cve_Doc
+                If String.IsNullOrWhiteSpace(Field.FieldType) Then Field.FieldType = eBook.BusinessLayer.CLS_Template_Fields.DATA_TEXTO
+                If String.Equals(Field.FieldType, eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, StringComparison.OrdinalIgnoreCase) AndAlso String.IsNullOrWhiteSpace(Field.Letter) Then
+                    If Letter Is Nothing Then Letter = Fields.Where(Function(f) f IsNot Nothing).Select(Function(f) If(f.Letter, String.Empty)).Concat({GetLastLetter(Cve_Doc)}).
+                        OrderBy(Function(l) l.Length).ThenBy(Function(l) l, StringComparer.OrdinalIgnoreCase).Last()
+                    Letter = PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(Letter)
+                    Field.Letter = Letter
+                End If
                 Field.Id = Field.Save(ConnString)
             Next
         End Sub
