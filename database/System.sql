@@ -707,3 +707,11 @@ CREATE TABLE [BLST_A69_Consulta] (
     [SUPPRAZONSOCXML] VARCHAR(2000) NULL
 )
 GO
+
+-- The fields registered per book by name (CLS_MailTemplateDAO.CheckFields counts the mail templates'
+-- rows, Id_Book being the book's name, and checks their columns only when it finds some).
+CREATE TABLE [cf_tb_fields] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Id_Book] NVARCHAR(255) NULL
+)
+GO

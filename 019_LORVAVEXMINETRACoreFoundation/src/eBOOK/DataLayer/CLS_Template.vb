@@ -88,7 +88,7 @@ Namespace eBOOK.DataLayer
                 Field.TemplateId = Cve_Doc
                 If String.IsNullOrWhiteSpace(Field.FieldType) Then Field.FieldType = eBook.BusinessLayer.CLS_Template_Fields.DATA_TEXTO
                 If String.Equals(Field.FieldType, eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, StringComparison.OrdinalIgnoreCase) AndAlso String.IsNullOrWhiteSpace(Field.Letter) Then
-                    If Letter Is Nothing Then Letter = Fields.Where(Function(f) f IsNot Nothing).Select(Function(f) If(f.Letter, String.Empty)).Concat({GetLastLetter(Cve_Doc)}).
+                    If Letter Is Nothing Then Letter = Fields.Where(Function(f) f IsNot Nothing).Select(Function(f) If(f.Letter, String.Empty)).Concat({If(GetLastLetter(Cve_Doc), String.Empty)}).
                         OrderBy(Function(l) l.Length).ThenBy(Function(l) l, StringComparer.OrdinalIgnoreCase).Last()
                     Letter = PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(Letter)
                     Field.Letter = Letter
