@@ -548,6 +548,8 @@ Public Module MOD_Funciones
                         .IsInternalBook = Interno
                         .IsForModule = IsForModule
                         .Name = BookName
+                        ' Its header table takes the book's name, under which its data classes read it (CLS_CertificadoDAO).
+                        .HeaderTableName = BookName
                         .TemplateId = Template.Id
 
                         ' The book record is saved first so it has an ID. If table creation

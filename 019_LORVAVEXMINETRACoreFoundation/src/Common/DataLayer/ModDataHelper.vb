@@ -22,14 +22,31 @@ Namespace Common.DataLayer
 
         ''' <summary>Runs a query and returns its rows.</summary>
         Friend Function GetTable(ByVal ConnectionString As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As DataTable
+            Return Run(ConnectionString, Sql, Values, Function(Command)
+                                                          Dim Table As New DataTable()
+                                                          Using Adapter As New SqlDataAdapter(Command)
+                                                              Adapter.Fill(Table)
+                                                          End Using
+                                                          Return Table
+                                                      End Function)
+        End Function
+
+        ''' <summary>
+        ''' Runs the command on the installer's shared connection and transaction of that database while
+        ''' SqlHelper.CHKConnections is set (as SqlHelper's own calls run), else on a connection of its own.
+        ''' </summary>
+        Private Function Run(Of T)(ByVal ConnectionString As String, ByVal Sql As String, ByVal Values() As Object, ByVal Work As Func(Of SqlCommand, T)) As T
+            Dim Shared_ As Tuple(Of SqlConnection, SqlTransaction) = If(PROCNASA.DataAccess.SqlHelper.CHKConnections Is Nothing, Nothing, PROCNASA.DataAccess.SqlHelper.GetCHKConnections(ConnectionString))
+            If Shared_ IsNot Nothing Then
+                Using Command As SqlCommand = NewCommand(Shared_.Item1, Sql, Values)
+                    Command.Transaction = Shared_.Item2
+                    Return Work(Command)
+                End Using
+            End If
             Using Connection As New SqlConnection(ConnectionString)
                 Connection.Open()
                 Using Command As SqlCommand = NewCommand(Connection, Sql, Values)
-                    Dim Table As New DataTable()
-                    Using Adapter As New SqlDataAdapter(Command)
-                        Adapter.Fill(Table)
-                    End Using
-                    Return Table
+                    Return Work(Command)
                 End Using
             End Using
         End Function
@@ -57,23 +74,13 @@ Namespace Common.DataLayer
 
         ''' <summary>Runs a statement and returns the rows it affected.</summary>
         Friend Function Execute(ByVal ConnectionString As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As Integer
-            Using Connection As New SqlConnection(ConnectionString)
-                Connection.Open()
-                Using Command As SqlCommand = NewCommand(Connection, Sql, Values)
-                    Return Command.ExecuteNonQuery()
-                End Using
-            End Using
+            Return Run(ConnectionString, Sql, Values, Function(Command) Command.ExecuteNonQuery())
         End Function
 
         ''' <summary>Runs a query and returns the first column of its first row (Nothing when there is none).</summary>
         Friend Function GetValue(ByVal ConnectionString As String, ByVal Sql As String, ByVal ParamArray Values() As Object) As Object
-            Using Connection As New SqlConnection(ConnectionString)
-                Connection.Open()
-                Using Command As SqlCommand = NewCommand(Connection, Sql, Values)
-                    Dim Value As Object = Command.ExecuteScalar()
-                    Return If(IsDBNull(Value), Nothing, Value)
-                End Using
-            End Using
+            Dim Value As Object = Run(ConnectionString, Sql, Values, Function(Command) Command.ExecuteScalar())
+            Return If(IsDBNull(Value), Nothing, Value)
         End Function
 
         ''' <summary>
