@@ -82,6 +82,12 @@ Namespace eBOOK.DataLayer
             For Each Field As eBook.BusinessLayer.CLS_Template_Fields In Fields
                 If Field Is Nothing Then Continue For
                 Field.TemplateId = Cve_Doc
+                ' A field given no type (the satellites leave some so) is stored as text.
+                If String.IsNullOrWhiteSpace(Field.FieldType) Then Field.FieldType = eBook.BusinessLayer.CLS_Template_Fields.TYPE_String
+                ' A numeric field takes the column letter after the template's last one when it is given none (its save refuses it without).
+                If Field.Id = 0 AndAlso String.Equals(Field.FieldType?.Trim(), eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, StringComparison.OrdinalIgnoreCase) AndAlso String.IsNullOrWhiteSpace(Field.Letter) Then
+                    Field.Letter = LORVAVEX.EVRERA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(GetLastLetter(Cve_Doc))
+                End If
                 Field.Id = Field.Save(ConnString)
             Next
         End Sub

@@ -60,7 +60,9 @@ Namespace eBOOK.DataLayer
         ''' <summary>The columns of a new book table: the fixed ones, then those of the fields that are not one of them.</summary>
         Friend Function ColumnList(ByVal FixedFields As String(), ByVal Fields As IEnumerable(Of String)) As String
             Dim Name As Func(Of String, String) = Function(d) d.Substring(0, d.IndexOf("]"c) + 1)
-            Return String.Join(", ", FixedFields.Concat(Fields.Where(Function(f) Not FixedFields.Any(Function(x) String.Equals(Name(x), Name(f), StringComparison.OrdinalIgnoreCase)))))
+            ' Fields of one name (any case) make one column, as the fixed ones do.
+            Return String.Join(", ", FixedFields.Concat(Fields.Where(Function(f) Not FixedFields.Any(Function(x) String.Equals(Name(x), Name(f), StringComparison.OrdinalIgnoreCase))).
+                                                        GroupBy(Name, StringComparer.OrdinalIgnoreCase).Select(Function(g) g.First())))
         End Function
 
         Private Function Connection(ByVal ConnectionString As String) As String

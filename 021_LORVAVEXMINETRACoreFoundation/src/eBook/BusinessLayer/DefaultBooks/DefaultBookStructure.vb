@@ -49,9 +49,13 @@ Namespace eBook.BusinessLayer.DefaultBooks
                          Fields.Select(Function(f) (f.Name, f.Caption, CLS_InternalBook.m_FDString, f.Length, f.Mandatory)).ToArray())
         End Function
 
-        ''' <summary>The same, with each field's type (TEXTO, NUMERO, FECHA, CLAVE, CHECK).</summary>
+        ''' <summary>
+        ''' The same, with each field's type (TEXTO, NUMERO, FECHA, CLAVE, CHECK). Nothing when no field
+        ''' is known: the book engine creates no book with an empty template, and the installers skip Nothing.
+        ''' </summary>
         Public Function Build(ByVal AssemblyName As String, ByVal BookName As String, ByVal Description As String, ByVal Version As String,
                               ByVal Folder As String, ByVal Fields As (Name As String, Caption As String, FieldType As String, Length As Integer, Mandatory As Boolean)()) As CLS_BookStructure
+            If Fields.Length = 0 Then Return Nothing
             Dim BookData As New CLS_BookInfo With {
                 .ActualFolio = 1,
                 .InitialFolio = 1,
