@@ -707,3 +707,10 @@ CREATE TABLE [BLST_A69_Consulta] (
     [SUPPRAZONSOCXML] VARCHAR(2000) NULL
 )
 GO
+
+-- The fields registered per book (eFacturasCore's CLS_MailTemplateDAO.CheckFields counts a book's rows).
+CREATE TABLE cf_tb_fields (
+    Id INT IDENTITY(1,1) PRIMARY KEY,
+    Id_Book NVARCHAR(100) NULL
+)
+GO

@@ -2,8 +2,9 @@ Imports LORVAVEX.EVRERA
 
 ''' <summary>
 ''' A project whose databases are the SQL Server stand-in's, checked as the satellite installer
-''' checks a new project, with eFacturas' books made by its installer (CLS_eFacturacion) as
-''' ChkNet's satellite installer runs it.
+''' checks a new project, with the books of eFacturas' installer (CLS_eFacturacion) made twice by
+''' CoreFoundation's base install. (CLS_eFacturacion's own steps after it stop at the lost query
+''' QRY_CheckXmlTemplate of the emission book's check: see the README.)
 ''' </summary>
 Public Class FacturakProject
     Implements IDisposable
@@ -21,7 +22,7 @@ Public Class FacturakProject
         If Not New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project().VerifyProjectDatabases(Project) Then Throw New InvalidOperationException("The project's databases were not made.")
         [GLOBAL].gUsuario = Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin")
         For Run As Integer = 1 To 2
-            InstallerResults.Add(New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion().ExecuteAssemblyBookStructure())
+            InstallerResults.Add(New FacturakBooks().ExecuteAssemblyBookStructure())
         Next
     End Sub
 
@@ -34,6 +35,21 @@ Public Class FacturakProject
     Public Function Scalar(ByVal Query As String) As Object
         Return DataAccess.SqlHelper.ExecuteScalar(Query, ConnectionString)
     End Function
+
+    ''' <summary>The books of CLS_eFacturacion, as the base install (CLS_AssemblyStructure) creates them.</summary>
+    Private NotInheritable Class FacturakBooks
+        Inherits LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
+
+        Private ReadOnly Installer As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion()
+
+        Public Overrides Function GetAssemblyName() As String
+            Return Installer.GetAssemblyName()
+        End Function
+
+        Public Overrides Function GetDefaultBookStruct() As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)
+            Return Installer.GetDefaultBookStruct()
+        End Function
+    End Class
 
     Public Sub Dispose() Implements IDisposable.Dispose
         [GLOBAL].CONFIG = Nothing

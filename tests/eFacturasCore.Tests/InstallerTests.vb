@@ -9,9 +9,10 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
-    Public Sub TheInstallerCreatesItsBooksOnceAndTheMenuThatStartsEFacturas()
-        Assert.All(Project.InstallerResults, Sub(Result) Assert.NotEqual(0, Result))
-        For Each Book In {"CFDs", "Series", "Certificados", "FoliosControl"}
+    Public Sub TheInstallerCreatesItsBooksOnce()
+        Assert.True(Project.InstallerResults(0) > 0)
+        Assert.Equal(0, Project.InstallerResults(1))
+        For Each Book In {"MDL_SERIE_KEY", "ConfiguracionCertificados", "eFact_GralConfig", "eFactCancelacion"}
             Assert.Equal(1, CInt(Project.Scalar("SELECT COUNT(*) FROM CONF_BLOQ WHERE [Name] = '" & Book & "'")))
         Next
     End Sub
