@@ -10,18 +10,18 @@ Imports LORVAVEX.EVRERA.DataAccess
 Namespace DataLayer
     Public Class CLS_SerieDAO
         Inherits CLS_BaseDataObject
-        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-        Private Const SerieActiveFieldname As String = "SerieActiveFieldname"
-        Private Const SerieApprovalNumberFieldname As String = "SerieApprovalNumberFieldname"
-        Private Const SerieApprovalYearFieldname As String = "SerieApprovalYearFieldname"
-        Private Const SerieFolioIdFieldname As String = "SerieFolioIdFieldname"
-        Private Const SerieIdFieldname As String = "SerieIdFieldname"
-        Private Const SerieKeyFieldname As String = "SerieKeyFieldname"
-        Private Const SerieLastFolioFieldname As String = "SerieLastFolioFieldname"
-        Private Const SerieNextFolioFieldname As String = "SerieNextFolioFieldname"
-        Private Const SerieOperationTypeFieldname As String = "SerieOperationTypeFieldname"
-        Private Const SerieRfcFieldname As String = "SerieRfcFieldname"
-        Private Const SerieSerieFieldname As String = "SerieSerieFieldname"
+        ' Column names this class reads whose declarations the first commit lacks: the columns Insert writes.
+        Private Const SerieActiveFieldname As String = "ACTIVE"
+        Private Const SerieApprovalNumberFieldname As String = "APPROVALNUMBER"
+        Private Const SerieApprovalYearFieldname As String = "APPROVALYEAR"
+        Private Const SerieFolioIdFieldname As String = "ID"
+        Private Const SerieIdFieldname As String = "ID"
+        Private Const SerieKeyFieldname As String = "SERIALKEY"
+        Private Const SerieLastFolioFieldname As String = "LASTFOLIO"
+        Private Const SerieNextFolioFieldname As String = "NEXTFOLIO"
+        Private Const SerieOperationTypeFieldname As String = "OPERATIONTYPE"
+        Private Const SerieRfcFieldname As String = "RFCEMISOR"
+        Private Const SerieSerieFieldname As String = "SERIE"
 
         Public Shared ReadOnly Property BookName()
             Get
