@@ -5,7 +5,7 @@ using System.Linq;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
-	public class CLS_LoaderDataSet
+	public partial class CLS_LoaderDataSet
 	{
 		public enum ImportType
 		{
@@ -27,8 +27,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 			public string IdSolicitud { get; set; }
 
 		}
-		private DataSet data;
-
 
 		/// <summary>
 		/// Clones document IdMaestra/IdComprobante as IdMaestra+1/IdComprobante+1 and writes the

@@ -51,6 +51,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.UserInterface { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.UserInterface.Settings { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Utils { }
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.facturak.www { }
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.AccessControlManager.RestrictionOptions { }
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Configuracion { }
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Miscellany.Permissions { }
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Miscellany.RulesAndAlerts { }
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Contracts { }
 
 // Libraries that are not in the repository
 namespace LORVAVEX.MINETRA.Tools { }
@@ -146,3 +151,29 @@ namespace LORVAVEX.MINETRA.Satelites.MainApp.Utils { }
 namespace LORVAVEX.MINETRA.Sistemas { }
 namespace LORVAVEX.MINETRA.WCF { }
 namespace LORVAVEX.Satelites.AuditaNET.Core.BusinessLayer.OrdenPago { }
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Infrastructure.Funciones { }
+namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.Lib { }
+namespace LORVAVEX.MINETRA.CoreFoundation.Filters { }
+namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Miscellany.UserConfiguration { }
+namespace Colectas.CFDConsultaSAT.Entities { }
+namespace MinetraLogic { }
+namespace Syscfdi_40 { }
+namespace SATDownloader.Core.EntityObjects { }
+namespace SATDownloaderCore.BusinessLayer { }
+namespace SATDownloaderCore.DataLayer { }
+namespace SATDownloaderCore.EntityObjects { }
+namespace Guardata.Core.DataLayer { }
+namespace SpreadsheetGear.Drawing { }
+namespace CFDLib.Conversor { }
+namespace CFDLib.Entities.NotasDeEntrega { }
+namespace CFDLib.Entities.NotaDeEntrega { }
+namespace CFDLib.Entities.ComercioExterior11 { }
+namespace CFDLib.Entities.Complementos.CartaPorte20 { }
+namespace CFDLib.Entities.Complementos.Implocal10 { }
+namespace CFDLib.Entities.Complementos.ImpuestosLocales.v1_0 { }
+namespace CFDLib.Entities.Complementos.Pagos { }
+namespace CFDLib.Entities.Complementos.Pemex { }
+namespace CFDLib.Entities.Complementos.TimbreFiscalDigital { }
+namespace CFDLib.Entities.Complementos.TimbreFiscalDigital11 { }
+namespace Comercioexterior11 { }
+namespace Comercioexterior20 { }

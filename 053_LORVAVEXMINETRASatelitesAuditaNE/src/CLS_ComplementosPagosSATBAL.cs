@@ -110,7 +110,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
-        public override Guardata.Core.EntityObjects.CLS_ComplementosPagosInfo.FieldNames FieldName
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_ComplementosPagosInfo.FieldNames FieldName
         {
             get
             {
@@ -118,7 +118,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
-        public override Guardata.Core.EntityObjects.CLS_Pago.FieldNames FieldName2
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Pago.FieldNames FieldName2
         {
             get
             {
@@ -126,7 +126,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
-        public override Guardata.Core.EntityObjects.CLS_DoctoRelacionado.FieldNames FieldName3
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DoctoRelacionado.FieldNames FieldName3
         {
             get
             {
@@ -134,7 +134,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
-        public override Guardata.Core.EntityObjects.CLS_Impuestos.FieldNames FieldName4
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Impuestos.FieldNames FieldName4
         {
             get
             {
@@ -142,7 +142,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
-        public override Guardata.Core.EntityObjects.CLS_Retencion.FieldNames FieldName5
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Retencion.FieldNames FieldName5
         {
             get
             {
@@ -150,7 +150,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
-        public override Guardata.Core.EntityObjects.CLS_Traslado.FieldNames FieldName6
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Traslado.FieldNames FieldName6
         {
             get
             {
@@ -158,7 +158,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
-        public override Guardata.Core.EntityObjects.CLS_PagosTotales.FieldNames FieldName7
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_PagosTotales.FieldNames FieldName7
         {
             get
             {

@@ -17,9 +17,8 @@ using LORVAVEX.MINETRA.CoreFoundation.Library;
 using System.Xml.Linq;
 
 using DataTable = System.Data.DataTable;
-using CLS_Pago = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.Complementos.CLS_Pago;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.Config;
 
 #endregion
@@ -33,7 +32,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         /// </summary>
         public List<CLS_Pago> GetPagosG(string FileName)
         {
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Pago Pago = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Pago();
+            LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Pago Pago = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Pago();
             CLS_ComplementosPagosBAL _CLS_ComplementosPagosBAL = new CLS_ComplementosPagosBAL();
 
             CLS_ComprobanteInfo info = new CLS_ComprobanteInfo();
@@ -736,7 +735,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         /// Updates cancellation fields for one row, matched by num_doc equal to gMaestraInfo.ID. It
         /// throws if the book has no header table name.
         /// </summary>
-        public virtual bool ActualizarFechaCambioEstatus(Guardata.Core.EntityObjects.CLS_gMaestraInfo gMaestraInfo)
+        public virtual bool ActualizarFechaCambioEstatus(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo gMaestraInfo)
         {
             CLS_MAESTRA clsMaestraDAL = new CLS_MAESTRA();
             string headerTableName = clsMaestraDAL.GetHeaderTableName(m_BookName);
@@ -773,7 +772,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         /// through the column names in FieldName. Here the change date is always getdate() the
         /// first time, whatever the value of Cancelado.
         /// </summary>
-        public virtual bool CancelOnSatellite(Guardata.Core.EntityObjects.CLS_gMaestraInfo MaestraInfo, Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames FieldName)
+        public virtual bool CancelOnSatellite(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo MaestraInfo, LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames FieldName)
         {
             CLS_MAESTRA clsMaestraDAL = new CLS_MAESTRA();
             // The table is resolved from this.BookName, while the error message below reports

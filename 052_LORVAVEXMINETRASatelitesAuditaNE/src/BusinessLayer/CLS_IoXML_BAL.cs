@@ -11,8 +11,8 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.ComercioExterior;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Pagos;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using cfdv3_2 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2;
-using cfdv3_3 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using cfdv3_2 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
+using cfdv3_3 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 
@@ -937,7 +937,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                             break;
                                     }
                                 }
-                                PagoInfo.Documentos = new List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_DoctoRelacionado>();
+                                PagoInfo.Documentos = new List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DoctoRelacionado>();
                                 // This list is recreated for every Pago, so after the loop it
                                 // holds only the related documents of the last payment.
                                 // PagoInfo.Documentos holds each payment's own documents.
@@ -992,7 +992,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         DoctosRelacionados.Add(DoctosRelacionadosInfo);
                                     }
                                 }
-                                PagoInfo.Impuestos = new List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Impuestos>();
+                                PagoInfo.Impuestos = new List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Impuestos>();
                                 // Like DoctosRelacionados, this list holds only the last payment's
                                 // tax nodes.
                                 ImpuestosPago = new List<CLS_ImpuestosSATInfo>();
@@ -1017,7 +1017,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         }
                                         if (doctoRelacionado.HasChildNodes)
                                         {
-                                            ImpuestosInfo.Retenciones = new List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Retencion>();
+                                            ImpuestosInfo.Retenciones = new List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Retencion>();
                                             foreach (XmlNode Retencion in doctoRelacionado.ChildNodes)
                                             {
                                                 if ((doctoRelacionado.Name == prefijo + "Retencion"))
@@ -1054,7 +1054,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         }
                                         if (doctoRelacionado.HasChildNodes)
                                         {
-                                            ImpuestosInfo.Traslados = new List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Traslado>();
+                                            ImpuestosInfo.Traslados = new List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Traslado>();
                                             foreach (XmlNode Traslado in doctoRelacionado.ChildNodes)
                                             {
                                                 if ((doctoRelacionado.Name == prefijo + "Traslado"))

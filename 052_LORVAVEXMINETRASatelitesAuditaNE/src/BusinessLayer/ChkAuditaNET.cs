@@ -104,7 +104,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_Bitacora_BAL gBitacoraBAL = new CLS_Bitacora_BAL();
             lstBookstruct.Add(gBitacoraBAL.GetBookStructure(m_AssemblyName));
             
-            Guardata.Core.BusinessLayer.CLS_BitacoraBAL gBitacoraBAL2 = new Guardata.Core.BusinessLayer.CLS_BitacoraBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL gBitacoraBAL2 = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL();
             lstBookstruct.Add(gBitacoraBAL2.GetBookStructure(m_AssemblyName));
             
             CLS_gMaestraSAT_BAL gMaestraBAL = new CLS_gMaestraSAT_BAL();
@@ -119,13 +119,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_ReciboSAT_BAL reciboSAT = new CLS_ReciboSAT_BAL();
             lstBookstruct.Add(reciboSAT.GetBookStructure(m_AssemblyName));
             
-            Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL recibo = new Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL recibo = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL();
             lstBookstruct.Add(recibo.GetBookStructure(ChkAuditaNET.m_AssemblyName));
             
-            Guardata.Core.BusinessLayer.CLS_gTipoComprobante gTC = new Guardata.Core.BusinessLayer.CLS_gTipoComprobante();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gTipoComprobante gTC = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gTipoComprobante();
             lstBookstruct.Add(gTC.GetBookStructure(m_AssemblyName));
 
-            Guardata.Core.BusinessLayer.CLS_gOrigen orig = new Guardata.Core.BusinessLayer.CLS_gOrigen();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gOrigen orig = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gOrigen();
             lstBookstruct.Add(orig.GetBookStructure(m_AssemblyName));
 
             CLS_GeneralConfig_BAL generalConfigBll = new CLS_GeneralConfig_BAL();
@@ -134,19 +134,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_AgrupacionesSAT_BAL agrupacionSATBAL = new CLS_AgrupacionesSAT_BAL();
             lstBookstruct.Add(agrupacionSATBAL.GetBookStructure(m_AssemblyName));
        
-            Guardata.Core.BusinessLayer.CLS_AgrupacionesBAL agrupacionesBAL = new Guardata.Core.BusinessLayer.CLS_AgrupacionesBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL agrupacionesBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL();
             lstBookstruct.Add(agrupacionesBAL.GetBookStructure(m_AssemblyName));
         
             CLS_GruposComprobantesSAT_BAL gruposCompBAL = new CLS_GruposComprobantesSAT_BAL();
             lstBookstruct.Add(gruposCompBAL.GetBookStructure(m_AssemblyName));
 
-            Guardata.Core.BusinessLayer.CLS_GruposComprobantesBAL gruposCompBAL2 = new Guardata.Core.BusinessLayer.CLS_GruposComprobantesBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposComprobantesBAL gruposCompBAL2 = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposComprobantesBAL();
             lstBookstruct.Add(gruposCompBAL2.GetBookStructure(m_AssemblyName));
 
             CLS_GruposNombresSAT_BAL gruposNomBAL = new CLS_GruposNombresSAT_BAL();
             lstBookstruct.Add(gruposNomBAL.GetBookStructure(m_AssemblyName));
             
-            Guardata.Core.BusinessLayer.CLS_GruposNombresBAL gruposNomBAL2 = new Guardata.Core.BusinessLayer.CLS_GruposNombresBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposNombresBAL gruposNomBAL2 = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposNombresBAL();
             lstBookstruct.Add(gruposNomBAL2.GetBookStructure(m_AssemblyName));
 
             Client cliente = new Client();
@@ -444,7 +444,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     CLS_Bitacora_BAL bitacoraSATBAL = new CLS_Bitacora_BAL();
                     bitacoraSATBAL.AltergBitacora();
 
-                    Guardata.Core.BusinessLayer.CLS_BitacoraBAL bitacoraBAL = new Guardata.Core.BusinessLayer.CLS_BitacoraBAL();
+                    LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL bitacoraBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL();
                     bitacoraBAL.AltergBitacora();
 
                     // Earlier steps may have closed the wait form, so it is shown again before
@@ -604,7 +604,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             //Creamos o actualizamos los subconjuntos existentes en el sistema.
             new CLS_Bitacora_BAL().GetOrCreateBitacoraSubset(0);
 
-            new Guardata.Core.BusinessLayer.CLS_BitacoraBAL().GetOrCreateBitacoraSubset(1);
+            new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL().GetOrCreateBitacoraSubset(1);
 
             new CLS_AdditionalComponentsBAL.eProductSupplier().GetOrCreateDefaultSubset();
 
@@ -746,10 +746,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         /// </summary>
         private void fillDefaultDataSource()
         {
-            new Guardata.Core.BusinessLayer.CLS_gOrigen().FillDefaulDataBase();
-            new Guardata.Core.BusinessLayer.CLS_gTipoComprobante().FillDefaulDataBase();
+            new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gOrigen().FillDefaulDataBase();
+            new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gTipoComprobante().FillDefaulDataBase();
             new CLS_AgrupacionesSAT_BAL().FillDefaulDataBase();
-            new Guardata.Core.BusinessLayer.CLS_AgrupacionesBAL().FillDefaulDataBase();
+            new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL().FillDefaulDataBase();
 
             CLS_GeneralConfig_BAL generalConfigBll = new CLS_GeneralConfig_BAL();
             generalConfigBll.FillDefaultDAtabase();
@@ -1129,7 +1129,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_ReciboSAT_BAL reciboBAL = new CLS_ReciboSAT_BAL();
             reciboBAL.GetOrCreateDefaultFormatPrint();
 
-            var reciboGeneralBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL();
+            var reciboGeneralBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL();
             reciboGeneralBAL.GetOrCreateDefaultFormatPrint();
 
 
@@ -1398,7 +1398,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_ReciboSAT_BAL reciboSATBAL = new CLS_ReciboSAT_BAL();
             reciboSATBAL.VerifyDefaultStored();
 
-            Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL reciboGeneralBAL = new Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL reciboGeneralBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL();
             reciboGeneralBAL.VerifyDefaultStored();
 
 
@@ -1434,7 +1434,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
         private void verifyDefaultFunctions()
         {
-            Guardata.Core.BusinessLayer.CLS_ReciboBAL reciboBAL2 = new Guardata.Core.BusinessLayer.CLS_ReciboBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL reciboBAL2 = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL();
             reciboBAL2.VerifyDefaultFunctions();
 
             Guardata.Core.BusinessLayer.CLS_gMaestraBAL cMaestraBAL = new Guardata.Core.BusinessLayer.CLS_gMaestraBAL();

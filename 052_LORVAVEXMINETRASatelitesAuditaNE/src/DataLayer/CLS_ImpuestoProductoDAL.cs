@@ -12,7 +12,7 @@ using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA;
 
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
-using CfdLib = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using CfdLib = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 

@@ -31,7 +31,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         /// ImpuestosRetenidos are enumerated without a null check, so they must be non-null. Pagos
         /// may be null or empty.
         /// </summary>
-        public string Save3(LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo MaestraInfo, Guardata.Core.EntityObjects.CLS_gComprobanteInfo ComprobanteInfo, List<CLS_ImpuestosTrasladosInfo> ImpuestosTrasladados, List<CLS_ImpuestosRetencionesInfo> ImpuestosRetenidos, ref DataTable dtGmaestrasat, ref DataTable dtComprobantesH, ref DataTable dtComprobantesD, ref DataTable dtImpuestosTras, ref DataTable dtImpuestosRet, ref DataTable dtPagos, ref DataTable dtPagosDocs, ref DataTable dtPagosImpuestos, ref DataTable dtPagosTraslados, ref DataTable dtPagosRetenciones, int idmaestra, int idcomprob, ref int idimptras, ref int idimpret, ref int idpago, ref int idpagodoc, ref int idpagoimp, ref int idpagoimpret, ref int idpagoimptras, List<Core.EntityObjects.Complementos.Pagos.CLS_PagoSATInfo> Pagos = null)
+        public string Save3(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo MaestraInfo, LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo ComprobanteInfo, List<CLS_ImpuestosTrasladosInfo> ImpuestosTrasladados, List<CLS_ImpuestosRetencionesInfo> ImpuestosRetenidos, ref DataTable dtGmaestrasat, ref DataTable dtComprobantesH, ref DataTable dtComprobantesD, ref DataTable dtImpuestosTras, ref DataTable dtImpuestosRet, ref DataTable dtPagos, ref DataTable dtPagosDocs, ref DataTable dtPagosImpuestos, ref DataTable dtPagosTraslados, ref DataTable dtPagosRetenciones, int idmaestra, int idcomprob, ref int idimptras, ref int idimpret, ref int idpago, ref int idpagodoc, ref int idpagoimp, ref int idpagoimpret, ref int idpagoimptras, List<Core.EntityObjects.Complementos.Pagos.CLS_PagoSATInfo> Pagos = null)
         {
             // These fields are normalized to "" because several of them are later used with
             // .Replace(...) or passed through sqlEscape/Truncate. A null here would throw a
@@ -170,7 +170,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 // by their other columns.
                 if (ComprobanteInfo.Detalle.Count > 0)
                 {
-                    foreach (Guardata.Core.EntityObjects.CLS_gComprobanteDetalleInfo DetalleInfo in ComprobanteInfo.Detalle)
+                    foreach (LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteDetalleInfo DetalleInfo in ComprobanteInfo.Detalle)
                     {
                         DataRow drComprobanteDetalle = dtComprobantesD.NewRow();
                         drComprobanteDetalle["NUM_DOC"] = idcomprob;

@@ -4,7 +4,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
     /// Field name map for SAT groupings. Every base name resolves to a column in this database,
     /// with the "SAT" suffix on all but Id, which is "Num_Doc".
     /// </summary>
-    public class CLS_AgrupacionesSATFieldNames : LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_AgrupacionesInfo.FieldNames
+    public class CLS_AgrupacionesSATFieldNames : LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_AgrupacionesInfo.FieldNames
     {
         /// <summary>
         /// The overrides only forward to the constants below, so change a column name there and not

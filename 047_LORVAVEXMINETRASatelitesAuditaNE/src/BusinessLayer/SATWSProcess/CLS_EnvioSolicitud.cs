@@ -11,7 +11,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using AuditaNET;
 using AuditaNET.Requester;
 
-using PAC = LORVAVEX.MINETRA.CoreFoundation.eBook.PAC;
 using System.Xml.Linq;
 using System.Reflection;
 using LORVAVEX.EVRERA.BusinessLayer;

@@ -18,8 +18,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Logic.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ZALREVIK_AND_OTHERS;
 using LORVAVEX.EVRERA.DataAccess;
 using static LORVAVEX.EVRERA.GLOBAL;
-using ProjectInfo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ProjectInfo;
-using SystemData = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SystemData;
 
 #endregion
 

@@ -24,7 +24,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Comer
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.ValesDeDespensa;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Pagos;
 using Oracle.ManagedDataAccess.Client;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 
@@ -419,14 +419,14 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
 
                                 CLS_gComprobanteInfo oComprobantegInfo = CLS_IoXMLBAL.CreategComprobanteObject(null, oMaestra);
 
-                                Guardata.Core.EntityObjects.cfdv3_3.Comprobante oComprobanteXML33 = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante();
-                                Guardata.Core.EntityObjects.cfdv3_2.Comprobante oComprobanteXML32 = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante oComprobanteXML33 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante();
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante oComprobanteXML32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
 
                                 string VersionXML = BALSAT.GetVersionComprobante(oMaestra.XML);
                                 // Any version other than "3.3" is parsed with the 3.2 model.
                                 if (VersionXML == "3.3")
                                 {
-                                    oComprobanteXML33 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(ArchivoAnalizar);
+                                    oComprobanteXML33 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(ArchivoAnalizar);
                                     oMaestra = BALIoXML.GetXMLInfo3_3(oMaestra, oComprobanteXML33, oBitacora);
                                     BALIoXML.SetImpuestoISH(ref oMaestra, oComprobanteXML33);
                                     BALIoXML.SetRetencionesLocales33(oComprobanteXML33);
@@ -458,7 +458,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                                 }
                                 else
                                 {
-                                    oComprobanteXML32 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(ArchivoAnalizar);
+                                    oComprobanteXML32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(ArchivoAnalizar);
                                     oMaestra = BALIoXML.GetXMLInfo(oMaestra, oComprobanteXML32, oBitacora);
                                     BALIoXML.SetImpuestoISH(ref oMaestra, oComprobanteXML32);
                                     BALIoXML.SetTrasladosLocales32(oComprobanteXML32);
@@ -557,22 +557,22 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                                     CLS_ReciboSAT_BAL BALRecibo = new CLS_ReciboSAT_BAL();
 
                                     // Cambiar este comprobante v3_3 a v3.2.
-                                    Guardata.Core.EntityObjects.cfdv3_2.Comprobante oComprobanteActual = new Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante oComprobanteActual = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
                                     // The receipt builders take a 3.2 Comprobante, so a 3.3
                                     // document is copied field by field into that shape. The
                                     // receiver address is filled with empty strings because the
                                     // 3.3 object provides none.
                                     if (VersionXML == "3.3")
                                     {
-                                        oComprobanteActual.Complemento = new Guardata.Core.EntityObjects.cfdv3_2.ComprobanteComplemento();
+                                        oComprobanteActual.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                                         oComprobanteActual.Complemento.Any = oComprobanteXML33.Complemento.Any;
-                                        oComprobanteActual.Emisor = new Guardata.Core.EntityObjects.cfdv3_2.ComprobanteEmisor();
+                                        oComprobanteActual.Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor();
                                         oComprobanteActual.Emisor.rfc = oComprobanteXML33.Emisor.Rfc;
                                         oComprobanteActual.Emisor.nombre = oComprobanteXML33.Emisor.Nombre;
-                                        oComprobanteActual.Receptor = new Guardata.Core.EntityObjects.cfdv3_2.ComprobanteReceptor();
+                                        oComprobanteActual.Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor();
                                         oComprobanteActual.Receptor.rfc = oComprobanteXML33.Receptor.Rfc;
                                         oComprobanteActual.Receptor.nombre = oComprobanteXML33.Receptor.Nombre;
-                                        oComprobanteActual.Receptor.Domicilio = new Guardata.Core.EntityObjects.cfdv3_2.t_Ubicacion();
+                                        oComprobanteActual.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion();
                                         oComprobanteActual.Receptor.Domicilio.calle = "";
                                         oComprobanteActual.Receptor.Domicilio.noExterior = "";
                                         oComprobanteActual.Receptor.Domicilio.noInterior = "";
@@ -593,10 +593,10 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                                         oComprobanteActual.subTotal = oComprobanteXML33.SubTotal;
                                         oComprobanteActual.total = oComprobanteXML33.Total;
 
-                                        oComprobanteActual.Conceptos = new List<Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto>();
-                                        foreach (Guardata.Core.EntityObjects.cfdv3_3.ComprobanteConcepto oConceptos33 in oComprobanteXML33.Conceptos)
+                                        oComprobanteActual.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto>();
+                                        foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto oConceptos33 in oComprobanteXML33.Conceptos)
                                         {
-                                            Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto oConceptosActual = new Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto();
+                                            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto oConceptosActual = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto();
                                             oConceptosActual.cantidad = oConceptos33.Cantidad;
                                             oConceptosActual.descripcion = oConceptos33.Descripcion;
                                             oConceptosActual.importe = oConceptos33.Importe;

@@ -62,7 +62,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 CLS_CompaniaBAL companiaBALEmp = new CLS_CompaniaBAL();
                 CLS_CompaniaInfo companiaFormatoFactura = companiaBALEmp.GetCompaniaInfo();
                 ConfGeneralInfo = ConfGeneralBAL.GetGeneralConfigInfo();
-                List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_AgrupacionesInfo> Agrupaciones = new CLS_AgrupacionesSAT_BAL().GetAgreupacionesDefault();
+                List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_AgrupacionesInfo> Agrupaciones = new CLS_AgrupacionesSAT_BAL().GetAgreupacionesDefault();
                 List<CLS_CompConInfo> CompConSATList = new CLS_ComConBAL().GetEntityObjects();
                 #endregion
 

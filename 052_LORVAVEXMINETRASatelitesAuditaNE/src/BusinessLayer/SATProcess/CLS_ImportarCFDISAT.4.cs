@@ -20,7 +20,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
     using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
     using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-    using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+    using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
     using LORVAVEX.EVRERA;
     using LORVAVEX.EVRERA.DataAccess;
     using System;
@@ -373,7 +373,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             var gRecibosSAT = this.gMaestraDAl.GetHeaderTableName("gRecibosSAT");
             var recibo = new CLS_ReciboSAT_BAL();
 
-            var comprobanteAudnet = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+            var comprobanteAudnet = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
             var nomina = new CFDLib.Entities.Complementos.Nomina12.NominaEntity();
 
             // Builds the header from the master metadata first. The 3.3 overlay then completes the
@@ -383,24 +383,24 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
             var UUID = metadatGuardata.uuid;
 
-            var comprobanteAudnetN = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+            var comprobanteAudnetN = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
             // Only payroll documents are copied into the older 3.2 shape, which the Nomina 1.2
             // builder expects.
             if (metadatGuardata.Origen == "Recibos de Nómina")
             {
-                comprobanteAudnet.Complemento = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteComplemento();
+                comprobanteAudnet.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                 comprobanteAudnet.Complemento.Any = comprobante.Complemento.Any;
 
-                comprobanteAudnet.Emisor = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteEmisor();
+                comprobanteAudnet.Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor();
                 comprobanteAudnet.Emisor.rfc = comprobante.Emisor.Rfc;
                 comprobanteAudnet.Emisor.nombre = comprobante.Emisor.Nombre;
 
-                comprobanteAudnet.Receptor = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteReceptor();
+                comprobanteAudnet.Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor();
                 comprobanteAudnet.Receptor.rfc = comprobante.Receptor.Rfc;
                 comprobanteAudnet.Receptor.nombre = comprobante.Receptor.Nombre;
 
                 // Receiver address fields are set to empty strings rather than left null.
-                comprobanteAudnet.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.t_Ubicacion();
+                comprobanteAudnet.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion();
                 comprobanteAudnet.Receptor.Domicilio.calle = "";
                 comprobanteAudnet.Receptor.Domicilio.noExterior = "";
                 comprobanteAudnet.Receptor.Domicilio.noInterior = "";
@@ -424,11 +424,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 comprobanteAudnet.subTotal = comprobante.SubTotal;
                 comprobanteAudnet.total = comprobante.Total;
 
-                comprobanteAudnet.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto>();
+                comprobanteAudnet.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto>();
                 // Concepts are copied one for one. ClaveUnidad fills the 3.2 unidad field.
-                foreach (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.ComprobanteConcepto comprobanteConcepto in comprobante.Conceptos)
+                foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto comprobanteConcepto in comprobante.Conceptos)
                 {
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto noimpl = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto();
+                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto noimpl = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto();
                     noimpl.cantidad = comprobanteConcepto.Cantidad;
                     noimpl.descripcion = comprobanteConcepto.Descripcion;
                     noimpl.importe = comprobanteConcepto.Importe;

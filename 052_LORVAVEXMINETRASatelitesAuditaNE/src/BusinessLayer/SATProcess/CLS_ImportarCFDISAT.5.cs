@@ -18,18 +18,18 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Pagos
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.EVRERA;
 using static LORVAVEX.EVRERA.GLOBAL;
-using ComprobanteConcepto = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto;
-using ComprobanteEmisor = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteEmisor;
-using ComprobanteReceptor = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteReceptor;
+using ComprobanteConcepto = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto;
+using ComprobanteEmisor = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor;
+using ComprobanteReceptor = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor;
 using CLS_BookInfo = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo;
-using Comprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante;
-using Comprobante3_3 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante;
-using ComprobanteComplemento = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteComplemento;
-using t_Ubicacion = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.t_Ubicacion;
+using Comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante;
+using Comprobante3_3 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante;
+using ComprobanteComplemento = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento;
+using t_Ubicacion = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {

@@ -31,7 +31,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Comer
 using CFDLib.Entities.NotasDeEntrega;
 using CFDLib.Entities.NotaDeEntrega;
 using CFDLib.Entities.Complementos.ImpuestosLocales;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using CFDLib.Entities.Complementos.Nomina12;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer;
 using System.Data.SqlClient;
@@ -39,8 +39,8 @@ using CFDLib.Entities.ComercioExterior11;
 using DevExpress.LookAndFeel;
 using System.Drawing;
 using Guardata.Core.DataLayer;
-using cfdv3_2 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2;
-using cfdv3_3 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using cfdv3_2 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
+using cfdv3_3 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {

@@ -16,7 +16,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
     partial class CLS_ImportarCFDISAT
     {
-        public void AddRowToImported(LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo _MaestraInfo)
+        public void AddRowToImported(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo _MaestraInfo)
         {
             if (dtImported == null)
             {

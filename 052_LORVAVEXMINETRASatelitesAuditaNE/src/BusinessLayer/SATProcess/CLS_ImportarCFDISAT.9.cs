@@ -26,8 +26,8 @@ using static LORVAVEX.EVRERA.GLOBAL;
 using SpreadsheetGear;
 using SpreadsheetGear.Drawing;
 
-using CFDI32 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2;
-using CFDI33 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using CFDI32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
+using CFDI33 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using Nomina12 = CFDLib.Entities.Complementos.Nomina12;
 using CFDLib.Entities;
 

@@ -37,7 +37,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         private int DataSetCounter;
         private CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA gMaestraDAl = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA();
         private CLS_GeneralConfig_BAL ConfGeneralBAL = new CLS_GeneralConfig_BAL();
-        private EntityObjects.CLS_GeneralConfig_Info ConfGeneralInfo = new EntityObjects.CLS_GeneralConfig_Info();
+        private CLS_GeneralConfig_Info ConfGeneralInfo = new CLS_GeneralConfig_Info();
         private string FacturasEmitidasDir = string.Empty;
         private string FacturasRecibidasDir = string.Empty;
         private string RetencionesEmitidasDir = string.Empty;

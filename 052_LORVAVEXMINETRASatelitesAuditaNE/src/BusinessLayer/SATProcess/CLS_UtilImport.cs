@@ -14,15 +14,15 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.DataAccess;
 using static LORVAVEX.EVRERA.GLOBAL;
-using ComprobanteConcepto = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.ComprobanteConcepto;
+using ComprobanteConcepto = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto;
 using ComprobanteImpuestosRetencion =
- LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.ComprobanteImpuestosRetencion;
+ LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteImpuestosRetencion;
 using ComprobanteImpuestosTraslado =
- LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.ComprobanteImpuestosTraslado;
+ LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteImpuestosTraslado;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
@@ -377,7 +377,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             try
             {
                 var comprobante33 = new Comprobante();
-                var comprobante32 = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                var comprobante32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
 
                 // Any version other than "3.3" is parsed with the 3.2 model.
                 var version = gMaestraBAL.GetVersionComprobante(XMLString);
@@ -389,7 +389,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 }
                 else
                 {
-                    comprobante32 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.Deserialize(XMLString);
+                    comprobante32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.Deserialize(XMLString);
                 }
 
                 // Classification happens before any book is filled, so an invoice that does not
@@ -547,7 +547,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         }
                         else
                         {
-                            foreach (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto concepto in comprobante32.Conceptos)
+                            foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto concepto in comprobante32.Conceptos)
                             {
                                 dtSupplierProduct.Rows.Add(FillRowProductSupplierFrom32(dtSupplierProduct.NewRow(), concepto, comprobante32));
                             }
@@ -630,14 +630,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                     {
                         if ((comprobante32.Impuestos != null) && (comprobante32.Impuestos.Traslados != null))
                         {
-                            foreach (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado traslado in comprobante32.Impuestos.Traslados)
+                            foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado traslado in comprobante32.Impuestos.Traslados)
                             {
                                 dtTaxesTras.Rows.Add(FillRowTrasladoFrom32(dtTaxesTras.NewRow(), traslado, Num_Doc));
                             }
                         }
                         if ((comprobante32.Impuestos != null) && (comprobante32.Impuestos.Retenciones != null))
                         {
-                            foreach (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteImpuestosRetencion retencion in comprobante32.Impuestos.Retenciones)
+                            foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosRetencion retencion in comprobante32.Impuestos.Retenciones)
                             {
                                 dtTaxesRet.Rows.Add(FillRowRetencionFrom32(dtTaxesRet.NewRow(), retencion, Num_Doc));
                             }
@@ -841,7 +841,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         /// Exactly one of the two invoice objects is expected to be non-null. If both are null, the
         /// list stays empty and no rows are added.
         /// </summary>
-        public void FillDtEmployeeConceptFrom12(Comprobante comprobante33, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobante32, string strXML)
+        public void FillDtEmployeeConceptFrom12(Comprobante comprobante33, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante32, string strXML)
         {
             DataSet dsRecibo = new DataSet();
             // The payroll data is read again from the raw XML through a DataSet, alongside the
@@ -961,7 +961,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
 
 
-        public DataRow FillRowClientFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobante)
+        public DataRow FillRowClientFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante)
         {
             rw["RFC"] = comprobante.Receptor.rfc;
             rw["RazonSocial"] = comprobante.Receptor.nombre;
@@ -979,7 +979,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             return rw;
         }
 
-        public DataRow FillRowSupplierFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobante)
+        public DataRow FillRowSupplierFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante)
         {
             rw["RFC"] = comprobante.Emisor.rfc;
             rw["RazonSocial"] = comprobante.Emisor.nombre;
@@ -997,7 +997,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             return rw;
         }
 
-        public DataRow FillRowEmployeeFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobante)
+        public DataRow FillRowEmployeeFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante)
         {
             var employeeObject = new CLS_ReciboBAL().CreateReceptorNominaObject(comprobante.Complemento.Any);
 
@@ -1028,7 +1028,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             return rw;
         }
 
-        public DataRow FillRowProductFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto concepto)
+        public DataRow FillRowProductFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto concepto)
         {
             rw["Clave"] = !string.IsNullOrWhiteSpace(concepto.noIdentificacion) ? concepto.noIdentificacion : "Sin clasificar";
             rw["Descripcion"] = concepto.descripcion;
@@ -1037,7 +1037,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             return rw;
         }
 
-        public DataRow FillRowProductSupplierFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto concepto, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobante)
+        public DataRow FillRowProductSupplierFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto concepto, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante)
         {
             rw["Clave"] = !string.IsNullOrWhiteSpace(concepto.noIdentificacion) ? concepto.noIdentificacion : "Sin clasificar";
             rw["Descripcion"] = concepto.descripcion;
@@ -1048,7 +1048,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             return rw;
         }
 
-        public DataRow FillRowTrasladoFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado traslado, int Num_doc)
+        public DataRow FillRowTrasladoFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado traslado, int Num_doc)
         {
             rw["IdComprobante"] = Num_doc;
             rw["impuesto"] = traslado.impuesto;
@@ -1057,7 +1057,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             return rw;
         }
 
-        public DataRow FillRowRetencionFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteImpuestosRetencion retencion, int Num_doc)
+        public DataRow FillRowRetencionFrom32(DataRow rw, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosRetencion retencion, int Num_doc)
         {
             rw["IdComprobante"] = Num_doc;
             rw["impuesto"] = retencion.impuesto;

@@ -22,13 +22,12 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.OTROS.NOM;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.OTROS.NOM._12;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.CORE.Foundation;
 using LORVAVEX.EVRERA.DataAccess;
 using static LORVAVEX.EVRERA.GLOBAL;
-using LORVAVEX.EVRERA.GLOBAL.USER;
 using DefaultBooks = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
@@ -101,27 +100,27 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                 return "ComplementosPagosTrasladoSAT";
             }
         }
-        public override Satelites.Guardata.Core.EntityObjects.CLS_ComplementosPagosInfo.FieldNames FieldName
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_ComplementosPagosInfo.FieldNames FieldName
         {
             get { return fieldNames; }
         }
-        public override Satelites.Guardata.Core.EntityObjects.CLS_Pago.FieldNames FieldName2
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Pago.FieldNames FieldName2
         {
             get { return fieldNames2; }
         }
-        public override Satelites.Guardata.Core.EntityObjects.CLS_DoctoRelacionado.FieldNames FieldName3
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DoctoRelacionado.FieldNames FieldName3
         {
             get { return fieldNames3; }
         }
-        public override Satelites.Guardata.Core.EntityObjects.CLS_Impuestos.FieldNames FieldName4
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Impuestos.FieldNames FieldName4
         {
             get { return fieldNames4; }
         }
-        public override Satelites.Guardata.Core.EntityObjects.CLS_Retencion.FieldNames FieldName5
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Retencion.FieldNames FieldName5
         {
             get { return fieldNames5; }
         }
-        public override Satelites.Guardata.Core.EntityObjects.CLS_Traslado.FieldNames FieldName6
+        public override LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Traslado.FieldNames FieldName6
         {
             get { return fieldNames6; }
         }
@@ -151,7 +150,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                 CLS_CompaniaInfo infoFacturak = companiaBAL.GetCompaniaInfo();
                 generalConfigInfo = BALConfig.GetGeneralConfigInfo();
                 List<CLS_AgrupacionesInfo> AgrupacionesList = new CLS_AgrupacionesSAT_BAL().GetAgreupacionesDefault();
-                List<CLS_CompConInfo> CompanyList = new Satelites.Guardata.Core.BusinessLayer.CLS_ComConBAL().GetEntityObjects();
+                List<CLS_CompConInfo> CompanyList = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ComConBAL().GetEntityObjects();
                 CLS_IoXML_BAL ioXML = new CLS_IoXML_BAL
                 {
                     FacturakInfo = infoFacturak,
@@ -201,7 +200,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                 // matching the version is deserialized, and only version 3.3 goes
                                 // on to payment extraction.
                                 Comprobante comprobante = new Comprobante();
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobanteCp = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobanteCp = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
 
                                 //cfdi 3.3
                                 if (ioGuardata.GetVersionComprobante(infogmaestra.XML) == "3.3")
@@ -222,7 +221,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                 }
                                 else
                                 {
-                                    comprobanteCp = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.Deserialize(xmlComprobante);
+                                    comprobanteCp = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.Deserialize(xmlComprobante);
                                     infogmaestra = ioXML.GetXMLInfo(infogmaestra, comprobanteCp, infobitacora);
                                     ioXML.SetImpuestoISH(ref infogmaestra, comprobanteCp);
                                     infocomprobantecp = CLS_IoXML_BAL.CreategComprobanteObject(infocomprobantecp, comprobanteCp, xmlComprobante, "Texto");
