@@ -1,0 +1,128 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+using System.Xml;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
+
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
+{
+    /// <summary>
+    /// Business class of the CFDI master downloaded from the SAT (book gMaestraSAT), written from its callers: Guardata's
+    /// master business class working through CLS_gMaestraSAT_DAL, whose book and field names are the SAT book's.
+    /// </summary>
+    public class CLS_gMaestraSAT_BAL : Guardata.Core.BusinessLayer.CLS_gMaestraBAL
+    {
+        private readonly CLS_gMaestraSAT_DAL m_gMaestraSATDAL = new CLS_gMaestraSAT_DAL();
+        private readonly CLS_gMaestraSATFieldNames m_FieldNames = new CLS_gMaestraSATFieldNames();
+
+        public CLS_gMaestraSAT_BAL()
+        {
+            gMaestraDAL = m_gMaestraSATDAL;
+        }
+
+        public new string ConnectionString
+        {
+            get { return m_gMaestraSATDAL.ConnectionString; }
+            set
+            {
+                base.ConnectionString = value;
+                m_gMaestraSATDAL.ConnectionString = value;
+            }
+        }
+
+        /// <summary>The master book's fields under the SAT book's column names.</summary>
+        public override CLS_Template_Field_Collection GetTemplateFieldCollection()
+        {
+            CLS_Template_Field_Collection fields = base.GetTemplateFieldCollection();
+            foreach (CLS_Template_Fields field in fields)
+            {
+                var property = typeof(Facturak.Entity.CLS_gMaestraInfo.FieldNames).GetProperty(field.FieldName);
+                field.FieldName = property != null ? (string)property.GetValue(m_FieldNames, null) : field.FieldName + "SAT";
+            }
+            return fields;
+        }
+
+        public override CLS_BookStructure GetBookStructure(string AssemblyName)
+        {
+            CLS_BookStructure structure = base.GetBookStructure(AssemblyName);
+            structure.Book.Name = m_gMaestraSATDAL.BookName;
+            structure.Template.Description = m_gMaestraSATDAL.BookName;
+            return structure;
+        }
+
+        public override void AltergMaestra()
+        {
+            m_gMaestraSATDAL.AltergMaestra();
+        }
+
+        public override bool CreateAnioMesOrigenIndex()
+        {
+            return m_gMaestraSATDAL.CreateAnioMesOrigenIndex();
+        }
+
+        public override bool CreateResumenAnualIndex()
+        {
+            return m_gMaestraSATDAL.CreateResumenAnualIndex();
+        }
+
+        public override bool CreateComprobantesImportadosIndex()
+        {
+            return m_gMaestraSATDAL.CreateComprobantesImportadosIndex();
+        }
+
+        public override bool CreateComprobantesConPagoIndex()
+        {
+            return m_gMaestraSATDAL.CreateComprobantesConPagoIndex();
+        }
+
+        public void VerifyStoredProcedureComprobantesSAT()
+        {
+            m_gMaestraSATDAL.VerifyStoredProcedureComprobantesSAT();
+        }
+
+        /// <summary>Whether the purchase-order addenda is saved with each CFDI (the licence serial decides it).</summary>
+        public void SetIsMisatix(bool IsMisatix)
+        {
+            m_gMaestraSATDAL.IsMISATIX = IsMisatix;
+        }
+
+        public DataTable GetTableSchema(string Book, string tipo)
+        {
+            return m_gMaestraSATDAL.GetTableSchema(Book, tipo);
+        }
+
+        public new Facturak.Entity.CLS_gMaestraInfo GetEntityObjectByUUID(string UUID, string conn)
+        {
+            return m_gMaestraSATDAL.GetEntityObjectsByUUID(UUID, conn);
+        }
+
+        public new void CreateTableUUIDS_TMP(ref SqlTransaction transacConnection)
+        {
+            m_gMaestraSATDAL.CreateTableUUIDS_TMP(ref transacConnection);
+        }
+
+        public new void DROPTableUUIDS_TMP(ref SqlTransaction transacConnection)
+        {
+            m_gMaestraSATDAL.DROPTableUUIDS_TMP(ref transacConnection);
+        }
+
+        public new void ExecDeleteUUIDs(ref SqlTransaction transacConnection)
+        {
+            m_gMaestraSATDAL.ExecDeleteUUIDs(ref transacConnection);
+        }
+
+        /// <summary>The CFDI version that the XML's root (cfdi:Comprobante) declares: "3.2", "3.3", "4.0".</summary>
+        public string GetVersionComprobante(string XML)
+        {
+            if (string.IsNullOrWhiteSpace(XML))
+                return string.Empty;
+            var document = new XmlDocument();
+            document.LoadXml(XML);
+            XmlElement root = document.DocumentElement;
+            string version = root.GetAttribute("Version");
+            return string.IsNullOrEmpty(version) ? root.GetAttribute("version") : version;
+        }
+    }
+}
