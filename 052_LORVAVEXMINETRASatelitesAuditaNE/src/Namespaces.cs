@@ -177,3 +177,5 @@ namespace CFDLib.Entities.Complementos.TimbreFiscalDigital { }
 namespace CFDLib.Entities.Complementos.TimbreFiscalDigital11 { }
 namespace Comercioexterior11 { }
 namespace Comercioexterior20 { }
+namespace CFDlibSerializer.Entities.CfdComunes { }
+namespace CFDlibSerializer.AddendaSCRAP { }

@@ -10,7 +10,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 		/// movement. Any exception discards all tables built so far and returns null, so callers
 		/// must treat null differently from an empty list.
 		/// </summary>
-		public List<DataTable> GetNomina12BookDataSet_List(string FileName, CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante, String UUID)
+		public List<DataTable> GetNomina12BookDataSet_List(string FileName, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante, String UUID)
 		{
 			List<DataTable> NominaDataTable_List = new List<DataTable>();
 			try
@@ -205,7 +205,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 		/// receipt, recipient address and totals. The row is detached and the caller adds it to the
 		/// table.
 		/// </summary>
-		private DataRow FillRowInfoNomina12(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante, CFDLib.Entities.Complementos.Nomina12.NominaEntity Nomina, DataRow Row, string UUID)
+		private DataRow FillRowInfoNomina12(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante, CFDLib.Entities.Complementos.Nomina12.NominaEntity Nomina, DataRow Row, string UUID)
 		{
 			Row["Version"] = Nomina.Version;
 			Row["TipoNomina"] = Nomina.TipoNomina;

@@ -5,7 +5,7 @@ using CFDlibSerializer.Entities;
 using System;
 using System.Collections.Generic;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.TransportLayer;
-using CFDlibSerializer.Entities.Cfd32;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
 using System.Xml;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion

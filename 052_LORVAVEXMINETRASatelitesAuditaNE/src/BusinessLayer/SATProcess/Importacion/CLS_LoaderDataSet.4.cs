@@ -1,4 +1,4 @@
-using CFDlibSerializer.Entities.Cfd32;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -13,14 +13,14 @@ using CFDlibSerializer.Entities;
 using CFDLib.Entities.Complementos.Nomina12;
 using CFDlibSerializer.Entities.Cfd40;
 
-using CFDlibSerializer.Entities.Cfd32;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using CFDLib.Entities.Complementos.TimbreFiscalDigital11;
 using CFDLib.Entities.Complementos.Implocal10;
 
 using CFDLib.Entities.Complementos.ImpuestosLocales;
 using CFDLib.Entities.Complementos.ImpuestosLocales.v1_0;
-using CFDlibSerializer.Entities.Cfd33;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 
 using System.IO;
 using CFDLib.Entities.Complementos.TimbreFiscalDigital11;
@@ -37,7 +37,6 @@ using CFDLib.Entities.Complementos.CartaPorte20;
 using CFDlibSerializer.AddendaSCRAP;
 using System.Xml.Linq;
 using System.Xml.Serialization;
-using ComercialExteriorEntity = CFDlibSerializer.Entities.Cfd32.ComercialExteriorEntity;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
@@ -129,12 +128,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Cfd32 entities expose the tax IDs as lowercase "rfc", unlike the 3.3 and 4.0 entities;
         /// all three versions funnel into the same GetOrigen classification.
         /// </summary>
-        private string GetOrigen_32(CFDlibSerializer.Entities.Cfd32.Comprobante comprobante, DataSet xmlDataSet)
+        private string GetOrigen_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante, DataSet xmlDataSet)
         {
             return GetOrigen(comprobante.Emisor.rfc, comprobante.Receptor.rfc, xmlDataSet);
         }
 
-        private string GetOrigen_33(CFDlibSerializer.Entities.Cfd33.Comprobante comprobante, DataSet xmlDataSet)
+        private string GetOrigen_33(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante comprobante, DataSet xmlDataSet)
         {
             return GetOrigen(comprobante.Emisor.Rfc, comprobante.Receptor.Rfc, xmlDataSet);
         }

@@ -1,4 +1,3 @@
-using CFDlibSerializer.Serializer.V32;
 using MinetraData;
 using LORVAVEX.MINETRA.Administrator.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Audita.Core;
@@ -879,7 +878,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         throw new Exception("El comprobante ya existe");
                     }
 
-                    CFDlibSerializer.Entities.Cfd32.Comprobante cfdi32 = CFDlibSerializer.Entities.Cfd32.Comprobante.LoadFromFile(xmlPath);
+                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante cfdi32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(xmlPath);
 
                     Load_gMaestra_32All(dataSetXml, cfdi32, xmlContent, xmlPath);
                 }
@@ -912,7 +911,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         throw new Exception("El comprobante ya existe");
                     }
 
-                    CFDlibSerializer.Entities.Cfd33.Comprobante cfdi33 = CFDlibSerializer.Entities.Cfd33.Comprobante.LoadFromFile(xmlPath);
+                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante cfdi33 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(xmlPath);
 
                     Load_gMaestra_33All(dataSetXml, cfdi33, xmlContent, xmlPath);
                 }
@@ -999,7 +998,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             }
         }
 
-        private void Load_gMaestra_32All(DataSet dataSetXml, CFDlibSerializer.Entities.Cfd32.Comprobante cfdi32, string xmlcadena, string xmlPath)
+        private void Load_gMaestra_32All(DataSet dataSetXml, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante cfdi32, string xmlcadena, string xmlPath)
         {
             int id_gmaestra = 0;
             int id_comprobanteEnc = 0;

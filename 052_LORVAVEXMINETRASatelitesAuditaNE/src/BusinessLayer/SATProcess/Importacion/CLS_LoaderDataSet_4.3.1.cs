@@ -4,7 +4,7 @@ using System.Linq;
 using System.Data;
 using CFDLib.Entities.Complementos.Nomina12;
 using System.Xml;
-using CFDlibSerializer.Entities.Cfd33;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
     public partial class CLS_LoaderDataSet

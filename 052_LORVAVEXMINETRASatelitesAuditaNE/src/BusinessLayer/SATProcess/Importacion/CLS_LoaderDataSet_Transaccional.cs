@@ -24,7 +24,7 @@ using DevExpress.XtraEditors;
 using DevExpress.Utils;
 using ConversionNumeroLetras;
 using System.Web.Services.Protocols;
-using CFDlibSerializer.Entities.Cfd33;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using System.ServiceModel;
 
 
@@ -42,7 +42,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// <param name="IdMaestra"></param>
         /// <param name="IdComprobante"></param>
         private void Load_ComplementosPagos_33(
-            CFDlibSerializer.Entities.Cfd33.Comprobante comprobante,
+            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante comprobante,
             int IdMaestra, int IdComprobante)
         {
             try
@@ -484,7 +484,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// <param name="comprobante"></param>
         /// <param name="IdMaestra"></param>
         private void Load_ComplementosComercioExterior_33(
-            CFDlibSerializer.Entities.Cfd33.Comprobante comprobante,
+            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante comprobante,
             int IdMaestra)
         {
             try
