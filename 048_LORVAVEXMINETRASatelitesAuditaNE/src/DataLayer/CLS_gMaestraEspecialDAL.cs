@@ -26,6 +26,43 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 {
     public partial class CLS_gMaestraEspecialDAL
     {
+        #region " propiedades "
+
+        /// <summary>
+        /// The book name is fixed. Every method passes it to GetHeaderTableName, so all of them
+        /// work on the header table of the same book.
+        /// </summary>
+        public const string m_BookName = "gMaestra";
+        private string m_ConnectionString;
+        /// <summary>
+        /// This field is written only by BuidQueryAnioMesOrigenIndex. GetListaUUIDG declares a
+        /// local variable with the same name, which hides this field inside that method.
+        /// </summary>
+        private string HeaderTableName;
+
+
+        public virtual string BookName
+        {
+            get { return m_BookName; }
+        }
+
+        public string ConnectionString
+        {
+            get { return m_ConnectionString; }
+            set { m_ConnectionString = value; }
+        }
+
+        /// <summary>
+        /// Each read of this property returns a new FieldNames instance. Column names used in
+        /// generated SQL come from that instance.
+        /// </summary>
+        public virtual EntityObjects.CLS_gMaestraEspecialInfo.FieldNames FieldName
+        {
+            get { return new EntityObjects.CLS_gMaestraEspecialInfo.FieldNames(); }
+        }
+
+        #endregion " propiedades "
+
         /// <summary>
         /// Reads the payment complement into a list of CLS_Pago, one per row of the "Pago" table.
         /// The list is empty when the XML has no Pago elements.

@@ -5,6 +5,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         /// <summary>Whether Save2 also saves the purchase-order addenda (set through the business class's SetIsMisatix).</summary>
         public bool IsMISATIX { get; set; }
 
+        /// <summary>The physical header and detail tables of a book, on this data class's connection.</summary>
+        public string GetHeaderTableName(string BookName)
+        {
+            return new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString }.GetHeaderTableName(BookName);
+        }
+
+        public string GetDetailTableName(string BookName)
+        {
+            return new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString }.GetDetailTableName(BookName);
+        }
+
         public string Save2(LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo MaestraInfo, LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo ComprobanteInfo, System.Collections.Generic.List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_ImpuestosTrasladosInfo> ImpuestosTrasladados, System.Collections.Generic.List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_ImpuestosRetencionesInfo> ImpuestosRetenidos, string ImpuestosTrasladadosTableName, string ImpuestosRetenidosTableName, string ComprobanteHeaderTableName, string ComprobanteDetailTableName, string ImpuestosProductoTableName, string PagosHeaderTableName, string DoctosPagosHeaderTableName, string ImpuestosPagosHeaderTableName, string RetencionesPagosHeaderTableName, string TrasladosPagosHeaderTableName, ref int IdMaestra, System.Collections.Generic.List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Pagos.CLS_PagoSATInfo> Pagos = null, System.Collections.Generic.List<CFDLib.Entities.Complementos.Nomina12.NominaEntity> Nomina12 = null, string gReciboSATTablename = "", LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante ComprobanteNomina = null, CFDLib.Entities.NominaEntity Nomina11 = null, System.Collections.Generic.List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.ComercioExterior.CLS_ComercioExteriorSATInfo> ComplementoComercioExteriorList = null, string htnComercioExt = "", string htnComercioExtMercancia = "", string htnMercanciaDescEspecificas = "", LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_AddendaNumOrden_Info AddendanumOrden = null, string TablaNameAddendanumOrden = "", LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_ValesDeDespensa_Info ValesDeDespensa = null, string htnValesDeDespensa = "", string dtnValesDeDespensa = "", LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_EstadoDeCuentaCombustibleInfo EstadoDeCuentaCombustible = null, string htnEstadoDeCuentaCombustible = "")
         {
             System.Text.StringBuilder SQLString = new System.Text.StringBuilder();

@@ -433,7 +433,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
             try
             {
                 string _ConnectionString=string.Empty;
-                if (Global.Funciones.EsMultiEmpresa())
+                if (global::Global.Funciones.EsMultiEmpresa())
                 {
                     var projectinfo1 = CLS_Solicitud_DAL.GetProjectInfoById(projectID);
                     _ConnectionString = SqlHelper.BuildSQLConnectionString(projectinfo1.EbookServer,
@@ -457,7 +457,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
         /// </summary>
         public string GetProjectInfo(int id){
             CLS_CompaniaInfo CompaniaInfo;
-            if (Global.Funciones.EsMultiEmpresa()) {
+            if (global::Global.Funciones.EsMultiEmpresa()) {
                 var projectinfo1 = CLS_Solicitud_DAL.GetProjectInfoById(id);
                 var _ConnectionString = SqlHelper.BuildSQLConnectionString(projectinfo1.EbookServer,
                     projectinfo1.EbookUser, projectinfo1.EstuderPassword, projectinfo1.EbookDatabase);

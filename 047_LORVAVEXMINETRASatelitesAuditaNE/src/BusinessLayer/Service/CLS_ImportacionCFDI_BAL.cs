@@ -376,7 +376,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 string ResultImportacion = string.Empty;
                 // Multi-company mode uses the connection string given to this instance. Otherwise
                 // the importer uses the system-wide one.
-                if (Global.Funciones.EsMultiEmpresa())
+                if (global::Global.Funciones.EsMultiEmpresa())
                 {
                     //Realiza la importación por modelo de datos 
                     ImportBAL = new CLS_ImportarCFDISAT() { ConnectionString = ConnectionString };

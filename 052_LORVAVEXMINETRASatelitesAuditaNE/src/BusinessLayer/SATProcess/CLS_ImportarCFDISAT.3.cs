@@ -1,4 +1,4 @@
-using CFDIpaq = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
+using CFDIpaq = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects;
 using DevExpress.XtraEditors;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
