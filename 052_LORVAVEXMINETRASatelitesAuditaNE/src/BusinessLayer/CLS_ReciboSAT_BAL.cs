@@ -1,0 +1,51 @@
+using System.Collections.Generic;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
+
+namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
+{
+    /// <summary>
+    /// The payroll receipts downloaded from the SAT (book gRecibosSAT), written from its callers: eFacturasCore's
+    /// receipts business class with the SAT book's name and column names (CLS_RecbioSATFieldNames).
+    /// </summary>
+    public class CLS_ReciboSAT_BAL : Facturak.Business.CLS_ReciboBAL
+    {
+        public const string BookNameSAT = "gRecibosSAT";
+        private readonly CLS_RecbioSATFieldNames m_FieldNames = new CLS_RecbioSATFieldNames();
+
+        public override string BookName
+        {
+            get { return BookNameSAT; }
+        }
+
+        public override Facturak.Entity.CLS_ReciboInfo.FieldNames FieldName
+        {
+            get { return m_FieldNames; }
+        }
+
+        /// <summary>The receipts book's fields, each under the SAT column of the same receipt field.</summary>
+        public override CLS_Template_Field_Collection GetTemplateFieldCollection()
+        {
+            var baseNames = new Facturak.Entity.CLS_ReciboInfo.FieldNames();
+            var satNames = new Dictionary<string, string>();
+            foreach (var property in typeof(Facturak.Entity.CLS_ReciboInfo.FieldNames).GetProperties())
+                satNames[(string)property.GetValue(baseNames, null)] = (string)property.GetValue(m_FieldNames, null);
+            CLS_Template_Field_Collection fields = base.GetTemplateFieldCollection();
+            foreach (CLS_Template_Fields field in fields)
+            {
+                string satName;
+                if (satNames.TryGetValue(field.FieldName, out satName))
+                    field.FieldName = satName;
+            }
+            return fields;
+        }
+
+        public override CLS_BookStructure GetBookStructure(string AssemblyName)
+        {
+            CLS_BookStructure structure = base.GetBookStructure(AssemblyName);
+            structure.Book.Name = BookNameSAT;
+            structure.Template.Description = BookNameSAT;
+            return structure;
+        }
+    }
+}
