@@ -94,7 +94,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 _Book.IsForModule = true;
 
                 /// BookName The Template Description is the same as the book name.
-                CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection _Fields = new CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
+                CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection _Fields = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection();
                 // One variable is reused for every field; each block must create a new instance
                 // before setting properties, or the collection would hold the same object several
                 // times.

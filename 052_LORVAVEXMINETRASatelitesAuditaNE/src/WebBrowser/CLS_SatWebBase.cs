@@ -118,7 +118,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
                 {
                     Directory.CreateDirectory(TempPath);
                 }
-                CoreFoundation.eBOOK.BusinessLayer.CLS_Book BookBAL = new CoreFoundation.eBOOK.BusinessLayer.CLS_Book();
+                CoreFoundation.eBook.BusinessLayer.CLS_Book BookBAL = new CoreFoundation.eBook.BusinessLayer.CLS_Book();
                 BookBAL.ConnectionString = ConnectionString;
                 CLS_BookInfo book = new CLS_BookInfo();
                 book = BookBAL.GetBook("Aud_FielTemporal");

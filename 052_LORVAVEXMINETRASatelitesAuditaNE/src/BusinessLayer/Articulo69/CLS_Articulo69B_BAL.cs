@@ -940,7 +940,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
                 DataTable dtRFC = CreateDefaultResultTableStructureArticulo69B();
                 _Articulo69BDAO = new Core.DataLayer.Articulo69.CLS_Articulo69BDAL();
                 List<CLS_SupplierInfo> _proveedores = _Articulo69BDAO.GetSuppliers();
-                List<CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo> _clientes = _Articulo69BDAO.GetClients();
+                List<CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo> _clientes = _Articulo69BDAO.GetClients();
                 if (_proveedores != null)
                 {
                     if (_proveedores.Count > 0)
@@ -965,7 +965,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
                     {
                         DataRow _row;
                         #region Clientes
-                        foreach (CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo _cliente in _clientes)
+                        foreach (CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo _cliente in _clientes)
                         {
                             _row = dtRFC.NewRow();
                             _row["ID"] = _cliente.Id;
@@ -997,7 +997,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
                 _Articulo69BDAO = new Core.DataLayer.Articulo69.CLS_Articulo69BDAL();
 
                 List<CLS_SupplierInfo> _proveedores = Origen == "Proveedores" ? _Articulo69BDAO.GetSuppliers() : null;
-                List<CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo> _clientes = Origen == "Clientes" ? _Articulo69BDAO.GetClients() : null;
+                List<CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo> _clientes = Origen == "Clientes" ? _Articulo69BDAO.GetClients() : null;
                 if (_proveedores != null)
                 {
                     if (_proveedores.Count > 0)
@@ -1022,7 +1022,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
                     {
                         DataRow _row;
                         #region Clientes
-                        foreach (CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo _cliente in _clientes)
+                        foreach (CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo _cliente in _clientes)
                         {
                             _row = dtRFC.NewRow();
                             _row["ID"] = _cliente.Id;
@@ -1187,7 +1187,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
         public CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection GetFieldCollectionStructure()
         {
 
-            CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection items = new CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
+            CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection items = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection();
             CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields item = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields();
 
             #region "Campos de Articulo69B"

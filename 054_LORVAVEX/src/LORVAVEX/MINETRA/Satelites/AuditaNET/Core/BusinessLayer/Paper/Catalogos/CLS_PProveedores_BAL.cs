@@ -203,7 +203,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Paper.Catalogo
         public CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection GetFieldCollectionStructure()
         {
 
-            CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection FieldCollection = new CoreFoundation.eBOOK.BusinessLayer.CLS_Template_Field_Collection();
+            CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection FieldCollection = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection();
             // This first instance is replaced before use. Every field below starts from a fresh
             // object, so adding one to the collection never shares state with another.
             CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields Field = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields();
