@@ -367,12 +367,12 @@ Public Class CLS_ReceivedComprobanteBAL
             CLS_ImportCFDBAL.CreateImportCFDXMLTable()
 
             Dim reportBAL As New CLS_ReportBAL
-            Dim report As CLS_ReportInfo = reportBAL.GetReport(CLS_ImportCFDBAL.ImportComprobanteReport)
+            Dim report As CLS_ReportInfo = reportBAL.GetReport(ImportReport)
             ' Registered only when missing, so later changes to the SQL or questions here do not
             ' reach an existing report.
             If report Is Nothing OrElse report.Id = 0 Then
                 report = New CLS_ReportInfo
-                report.Name = CLS_ImportCFDBAL.ImportComprobanteReport
+                report.Name = ImportReport
                 report.Description = "Reporte de resultados de importación de comprobantes recibidos."
                 report.ReportType = CLS_ReportInfo.eReportType.SQLStatement
                 ' BETWEEN includes both ends. The two questions below supply @Desde and @Hasta,
@@ -708,7 +708,7 @@ Public Class CLS_ReceivedComprobanteBAL
             ' gets "1", as the constants are declared.
             UsuariosFirmantes1.IdUsuario = ClaveUsuarioFirmante1
             UsuariosFirmantes1.Iniciales = "UF1"
-            UsuariosFirmantes1.Nombre = "UF1"
+            UsuariosFirmantes1.Nombre = "U.Firmante1"
 
 
             usuariosFirmantesBal.Save(UsuariosFirmantes1)
@@ -721,7 +721,7 @@ Public Class CLS_ReceivedComprobanteBAL
             UsuariosFirmantes2.IdGrupo = idGrupo2
             UsuariosFirmantes2.IdUsuario = ClaveUsuarioFirmante2
             UsuariosFirmantes2.Iniciales = "uf2"
-            UsuariosFirmantes2.Nombre = "uf2"
+            UsuariosFirmantes2.Nombre = "U.Firmante2"
             usuariosFirmantesBal.Save(UsuariosFirmantes2)
 
 
