@@ -18,8 +18,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Logic.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ZALREVIK_AND_OTHERS;
 using LORVAVEX.EVRERA.DataAccess;
 using static LORVAVEX.EVRERA.GLOBAL;
-using ProjectInfo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ProjectInfo;
-using SystemData = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SystemData;
 
 #endregion
 
@@ -435,7 +433,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
             try
             {
                 string _ConnectionString=string.Empty;
-                if (Global.Funciones.EsMultiEmpresa())
+                if (global::Global.Funciones.EsMultiEmpresa())
                 {
                     var projectinfo1 = CLS_Solicitud_DAL.GetProjectInfoById(projectID);
                     _ConnectionString = SqlHelper.BuildSQLConnectionString(projectinfo1.EbookServer,
@@ -459,7 +457,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
         /// </summary>
         public string GetProjectInfo(int id){
             CLS_CompaniaInfo CompaniaInfo;
-            if (Global.Funciones.EsMultiEmpresa()) {
+            if (global::Global.Funciones.EsMultiEmpresa()) {
                 var projectinfo1 = CLS_Solicitud_DAL.GetProjectInfoById(id);
                 var _ConnectionString = SqlHelper.BuildSQLConnectionString(projectinfo1.EbookServer,
                     projectinfo1.EbookUser, projectinfo1.EstuderPassword, projectinfo1.EbookDatabase);

@@ -16,7 +16,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.EVRERA.BusinessLayer;
 using static LORVAVEX.EVRERA.GLOBAL;
-using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info;
+using static SATProcessCore.EntityObjects.CLS_GeneralConfig_Info;
 using static LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
@@ -376,7 +376,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 string ResultImportacion = string.Empty;
                 // Multi-company mode uses the connection string given to this instance. Otherwise
                 // the importer uses the system-wide one.
-                if (Global.Funciones.EsMultiEmpresa())
+                if (global::Global.Funciones.EsMultiEmpresa())
                 {
                     //Realiza la importación por modelo de datos 
                     ImportBAL = new CLS_ImportarCFDISAT() { ConnectionString = ConnectionString };
