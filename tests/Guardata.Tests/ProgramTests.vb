@@ -1,10 +1,11 @@
-''' <summary>
+﻿''' <summary>
 ''' Guardata.exe &lt;login&gt; &lt;password&gt; CHKAUTO, as the satellite installer of its host starts it: Guardata's
 ''' installer (CLS_Guardata's book structure) runs on the project and tells the host its progress or its error.
 ''' </summary>
 Public Class ProgramTests
 
-    Private Shared ReadOnly Program As String = GetType(LORVAVEX.MINETRA.Satelites.Guardata.Classes.CLS_MenuOption).Assembly.Location
+    ' Where the build put it (CodeBase), not the test host's shadow copy, which lacks the libraries it loads later.
+    Private Shared ReadOnly Program As String = New Uri(GetType(LORVAVEX.MINETRA.Satelites.Guardata.Classes.CLS_MenuOption).Assembly.CodeBase).LocalPath
 
     ''' <summary>Runs Guardata.exe admin admin CHKAUTO on the pipe CLS_MenuOption names.</summary>
     Private Shared Function RunChkAuto(ByVal Program As String) As String
