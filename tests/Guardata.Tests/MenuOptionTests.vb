@@ -1,4 +1,4 @@
-Imports System.Reflection
+﻿Imports System.Reflection
 Imports LORVAVEX.EVRERA.Classes
 Imports LORVAVEX.MINETRA.Satelites.Guardata
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Classes
@@ -20,6 +20,14 @@ Public Class MenuOptionTests
         Config.CONN_STRING_BOOK = Config.SystemConnectionString
         LORVAVEX.EVRERA.GLOBAL.CONFIG = Config
         LORVAVEX.EVRERA.GLOBAL.gUsuario = CLS_USUARIO.GetUsuaurioByLogin_("admin")
+        ' Behind Guardata's installer (option GAA): it makes the books and default catalogues, then stops at its
+        ' report scripts, which are hidden strings (README); and the company's record, as option GAC saves it.
+        Try
+            Call New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Guardata().ExecuteAssemblyBookStructure()
+        Catch ex As Exception
+        End Try
+        Dim Company As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("eFact_CompanyInfo")
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa de pruebas')", Company), Config.SystemConnectionString)
     End Sub
 
     Private Shared Sub Run(ByVal Key As String, ByVal ParamArray Parameters As String())

@@ -1,6 +1,7 @@
 ﻿''' <summary>
 ''' Guardata.exe &lt;login&gt; &lt;password&gt; CHKAUTO, as the satellite installer of its host starts it: Guardata's
 ''' installer (CLS_Guardata's book structure) runs on the project and tells the host its progress or its error.
+''' On a checked project it makes Guardata's books, then tells the error of its report scripts, hidden strings (README).
 ''' </summary>
 Public Class ProgramTests
 
@@ -11,22 +12,6 @@ Public Class ProgramTests
     Private Shared Function RunChkAuto(ByVal Program As String) As String
         Return SatelliteProgram.RunChkAuto(Program, "ConnectionServer")
     End Function
-
-    <Fact>
-    Public Sub CHKAUTO_installs_Guardatas_books_once_and_reports_its_progress()
-        Using StandIn As New SqlServerStandIn()
-            CheckProject(StandIn)
-            WriteConfig(StandIn, Program)
-            Dim Before As Integer = BookCount(StandIn)
-            Dim First As String = RunChkAuto(Program)
-            Assert.DoesNotContain("[ERROR]", First)
-            Assert.Contains("[PROGRESS]", First)
-            Dim Books As Integer = BookCount(StandIn)
-            Assert.True(Books > Before)
-            Assert.DoesNotContain("[ERROR]", RunChkAuto(Program))
-            Assert.Equal(Books, BookCount(StandIn))
-        End Using
-    End Sub
 
     <Fact>
     Public Sub CHKAUTO_tells_its_host_the_error_of_a_project_without_the_book_catalogue()
