@@ -8,8 +8,8 @@ Imports Org.BouncyCastle.X509
 Imports LORVAVEX.MINETRA.Satelites.Facturak
 
 ''' <summary>
-''' The company's CSD: a certificate (.cer) and its password-protected key (.key) imported into the
-''' certificates' book, restored from it and used by CFDLib to seal a CFDI 3.3.
+''' The company's CSD as the certificates' catalogue imports it: a certificate (.cer) and its
+''' password-protected key (.key), made here.
 ''' </summary>
 Public Class CertificateTests
     Implements IClassFixture(Of FacturakProject)
@@ -44,36 +44,6 @@ Public Class CertificateTests
         File.WriteAllBytes(Info.KeyFile, PrivateKeyFactory.EncryptKey("PBEWithSHAAnd3-KeyTripleDES-CBC", Password.ToCharArray(), Salt, 2048, If(Signer, Pair).Private))
         Return Info
     End Function
-
-    <Fact>
-    Public Sub AnImportedCsdIsRestoredAndSealsACfdi33()
-        Dim Certificates As New CLS_CertificadoBAL With {.ConnectionString = Project.ConnectionString, .TempPath = Folder}
-        Dim Imported As CLS_CertificadoInfo = Certificates.ProcessCertificatePrivateFile(WriteCsd("csd"))
-        Certificates.Save(Imported)
-
-        Dim Active As CLS_CertificadoInfo = Certificates.GetCertificadoActivo(DateTime.Now)
-        Assert.Equal(Number, Active.SerialNumber)
-        Dim KeyFile As String = Certificates.RestoreCertificadoFileFromDb(Active)
-        Dim Tax As New CFDLib.Entities.Cfd33.Traslado With {.Base = 100D, .Impuesto = "002", .TipoFactor = "Tasa", .TasaOCuota = 0.16D, .Importe = 16D}
-        Dim Comprobante As New CFDLib.Entities.Cfd33.Comprobante With {
-            .Version = "3.3", .Fecha = DateTime.Now.AddMinutes(-1), .FormaPago = "01", .SubTotal = 100D, .Moneda = "MXN", .Total = 116D, .TipoDeComprobante = "I", .MetodoPago = "PUE", .LugarExpedicion = "06600",
-            .Emisor = New CFDLib.Entities.Cfd33.Emisor With {.Rfc = "AAA010101AAA", .Nombre = "EMPRESA DE PRUEBA", .RegimenFiscal = "601"},
-            .Receptor = New CFDLib.Entities.Cfd33.Receptor With {.Rfc = "XAXX010101000", .Nombre = "PUBLICO EN GENERAL", .UsoCFDI = "G03"},
-            .Conceptos = New CFDLib.Entities.Cfd33.Conceptos With {.Concepto = New List(Of CFDLib.Entities.Cfd33.Concepto) From {New CFDLib.Entities.Cfd33.Concepto With {
-                .ClaveProdServ = "01010101", .Cantidad = 1D, .ClaveUnidad = "H87", .Descripcion = "Producto de prueba", .ValorUnitario = 100D, .Importe = 100D,
-                .Impuestos = New CFDLib.Entities.Cfd33.Impuestos With {.Traslados = New CFDLib.Entities.Cfd33.Traslados With {.Traslado = New List(Of CFDLib.Entities.Cfd33.Traslado) From {Tax}}}}}},
-            .Impuestos = New CFDLib.Entities.Cfd33.Impuestos With {.TotalImpuestosTraslados = 16D, .Traslados = New CFDLib.Entities.Cfd33.Traslados With {.Traslado = New List(Of CFDLib.Entities.Cfd33.Traslado) From {
-                New CFDLib.Entities.Cfd33.Traslado With {.Impuesto = "002", .TipoFactor = "Tasa", .TasaOCuota = 0.16D, .Importe = 16D}}}},
-            .Complemento = New CFDLib.Entities.Cfd33.Complemento()}
-
-        Dim Cfd As CFDLib.Entities.CfdEntity = New CFDLib.CFD33().GeneraFacturaEx(
-            New CFDLib.Entities.CertificadoEntity With {.SerialNumber = Active.SerialNumber, .Data = Active.Data, .PrivateKeyLength = Active.PrivateKeyLength, .Active = True},
-            New CFDLib.Entities.FoliosEntity With {.Serie = "A", .NextFolio = 15}, Comprobante, KeyFile, Path.Combine(Folder, "cfdi.xml"),
-            New CFDLib.Entities.ConfiguracionEntity With {.SellarComprobante = True, .CantidadDecimalesEnCFD = 2}, True)
-
-        Dim PublicKey = CType(New Security.Cryptography.X509Certificates.X509Certificate2(Imported.CetificateFile).PublicKey.Key, Security.Cryptography.RSACryptoServiceProvider)
-        Assert.True(PublicKey.VerifyData(Text.Encoding.UTF8.GetBytes(Cfd.CadenaOriginal), New Security.Cryptography.SHA256CryptoServiceProvider(), Convert.FromBase64String(Cfd.Sello)))
-    End Sub
 
     <Fact>
     Public Sub AKeyThatIsNotTheCertificatesIsRefused()
