@@ -22,7 +22,7 @@ Public Class FacturakProject
         If Not New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project().VerifyProjectDatabases(Project) Then Throw New InvalidOperationException("The project's databases were not made.")
         [GLOBAL].gUsuario = Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin")
         For Run As Integer = 1 To 2
-            InstallerResults.Add(New FacturakBooks().ExecuteAssemblyBookStructure())
+            InstallerResults.Add(New InstallerBooks(New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion()).ExecuteAssemblyBookStructure())
         Next
     End Sub
 
@@ -36,24 +36,28 @@ Public Class FacturakProject
         Return DataAccess.SqlHelper.ExecuteScalar(Query, ConnectionString)
     End Function
 
-    ''' <summary>The books of CLS_eFacturacion, as the base install (CLS_AssemblyStructure) creates them.</summary>
-    Private NotInheritable Class FacturakBooks
-        Inherits LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
-
-        Private ReadOnly Installer As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion()
-
-        Public Overrides Function GetAssemblyName() As String
-            Return Installer.GetAssemblyName()
-        End Function
-
-        Public Overrides Function GetDefaultBookStruct() As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)
-            Return Installer.GetDefaultBookStruct()
-        End Function
-    End Class
-
     Public Sub Dispose() Implements IDisposable.Dispose
         [GLOBAL].CONFIG = Nothing
         [GLOBAL].gUsuario = Nothing
         Sql.Dispose()
     End Sub
+End Class
+
+''' <summary>The books of a satellite's installer, as CoreFoundation's base install (CLS_AssemblyStructure) creates them.</summary>
+Public NotInheritable Class InstallerBooks
+    Inherits LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
+
+    Private ReadOnly Installer As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
+
+    Public Sub New(ByVal Installer As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure)
+        Me.Installer = Installer
+    End Sub
+
+    Public Overrides Function GetAssemblyName() As String
+        Return Installer.GetAssemblyName()
+    End Function
+
+    Public Overrides Function GetDefaultBookStruct() As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)
+        Return Installer.GetDefaultBookStruct()
+    End Function
 End Class

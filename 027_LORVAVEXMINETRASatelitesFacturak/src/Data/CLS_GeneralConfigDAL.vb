@@ -50,8 +50,8 @@ Namespace Data
                     If Not IsDBNull(Row("ImportErrorPath")) Then
                         .ImportErrorPath = Row("ImportErrorPath")
                     End If
-                    If Not IsDBNull(Row("ImportProcesedPath")) Then
-                        .ImportProcesedPath = Row("ImportProcesedPath")
+                    If Not IsDBNull(Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.ImportProcesedPath)) Then
+                        .ImportProcesedPath = Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.ImportProcesedPath)
                     End If
                     If Not IsDBNull(Row("ImportXmlPath")) Then
                         .ImportXmlPath = Row("ImportXmlPath")
@@ -89,33 +89,33 @@ Namespace Data
                     End If
 
                     '22.- AutoImportClient
-                    If Not IsDBNull(Row("AutoImportClient")) Then
-                        .AutoImportClient = Row("AutoImportClient")
+                    If Not IsDBNull(Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportClient)) Then
+                        .AutoImportClient = Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportClient)
                     End If
 
                     '23.- AutoImportSupplier
-                    If Not IsDBNull(Row("AutoImportSupplier")) Then
-                        .AutoImportSupplier = Row("AutoImportSupplier")
+                    If Not IsDBNull(Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplier)) Then
+                        .AutoImportSupplier = Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplier)
                     End If
 
                     '24.- AutoImportTrabajador
-                    If Not IsDBNull(Row("AutoImportTrabajador")) Then
-                        .AutoImportTrabajador = Row("AutoImportTrabajador")
+                    If Not IsDBNull(Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajador)) Then
+                        .AutoImportTrabajador = Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajador)
                     End If
 
                     '25.- AutoImportProducts
-                    If Not IsDBNull(Row("AutoImportProducts")) Then
-                        .AutoImportProducts = Row("AutoImportProducts")
+                    If Not IsDBNull(Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportProducts)) Then
+                        .AutoImportProducts = Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportProducts)
                     End If
 
                     '26.- AutoImportSupplierProducts
-                    If Not IsDBNull(Row("AutoImportSupplierProducts")) Then
-                        .AutoImportSupplierProducts = Row("AutoImportSupplierProducts")
+                    If Not IsDBNull(Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplierProducts)) Then
+                        .AutoImportSupplierProducts = Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplierProducts)
                     End If
 
                     '27.- AutoImportTrabajadorProducts
-                    If Not IsDBNull(Row("AutoImportTrabajadorProducts")) Then
-                        .AutoImportTrabajadorProducts = Row("AutoImportTrabajadorProducts")
+                    If Not IsDBNull(Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajadorProducts)) Then
+                        .AutoImportTrabajadorProducts = Row(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajadorProducts)
                     End If
 
                     '28.- ImportarZalbeno
@@ -228,7 +228,7 @@ Namespace Data
                         Dim GeneralConfigInfoValues As New List(Of CLS_FieldValues)
 
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportErrorPath", .ImportErrorPath))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportProcesedPath", .ImportProcesedPath))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.ImportProcesedPath, .ImportProcesedPath))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportXmlPath", .ImportXmlPath))
                         ' The tax accounts are written as CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERO, but they are read back
                         ' as trimmed strings. Any value placed here must convert to a number.
@@ -241,12 +241,12 @@ Namespace Data
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("MostrarImpuestosSum", IIf(.MostrarImpuestosSum, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("MostrarImpuestosDet", IIf(.MostrarImpuestosDet, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportSource", .ImportSource, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportClient", IIf(.AutoImportClient, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportSupplier", IIf(.AutoImportSupplier, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportTrabajador", IIf(.AutoImportTrabajador, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportProducts", IIf(.AutoImportProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportSupplierProducts", IIf(.AutoImportSupplierProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportTrabajadorProducts", IIf(.AutoImportTrabajadorProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportClient, IIf(.AutoImportClient, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplier, IIf(.AutoImportSupplier, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajador, IIf(.AutoImportTrabajador, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportProducts, IIf(.AutoImportProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplierProducts, IIf(.AutoImportSupplierProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajadorProducts, IIf(.AutoImportTrabajadorProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportarZalbeno", IIf(.ImportarZalbeno, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("IDProyZalbeno", .IDProyZalbeno))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ExportNameFormat", .ExportNameFormat))
@@ -289,7 +289,7 @@ Namespace Data
                         Dim GeneralConfigInfoValues As New List(Of CLS_FieldValues)
 
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportErrorPath", .ImportErrorPath))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportProcesedPath", .ImportProcesedPath))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.ImportProcesedPath, .ImportProcesedPath))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportXmlPath", .ImportXmlPath))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("CtaIvaXPagar", .CtaIvaXPagar, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERO))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("CtaIvaXCobrar", .CtaIvaXCobrar, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMERO))
@@ -298,12 +298,12 @@ Namespace Data
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("MostrarImpuestosSum", IIf(.m_MostrarImpuestosSum, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("MostrarImpuestosDet", IIf(.m_MostrarImpuestosDet, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportSource", .ImportSource, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportClient", IIf(.AutoImportClient, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportSupplier", IIf(.AutoImportSupplier, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportTrabajador", IIf(.AutoImportTrabajador, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportProducts", IIf(.AutoImportProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportSupplierProducts", IIf(.AutoImportSupplierProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
-                        GeneralConfigInfoValues.Add(New CLS_FieldValues("AutoImportTrabajadorProducts", IIf(.AutoImportTrabajadorProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportClient, IIf(.AutoImportClient, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplier, IIf(.AutoImportSupplier, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajador, IIf(.AutoImportTrabajador, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportProducts, IIf(.AutoImportProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportSupplierProducts, IIf(.AutoImportSupplierProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
+                        GeneralConfigInfoValues.Add(New CLS_FieldValues(Entity.CLS_GeneralConfigInfo.DataBaseFieldName.AutoImportTrabajadorProducts, IIf(.AutoImportTrabajadorProducts, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ImportarZalbeno", IIf(.ImportarZalbeno, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.BOOLEAN))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("IDProyZalbeno", .IDProyZalbeno))
                         GeneralConfigInfoValues.Add(New CLS_FieldValues("ExportNameFormat", .ExportNameFormat))

@@ -82,8 +82,10 @@ Namespace eBOOK.DataLayer
             For Each Field As eBook.BusinessLayer.CLS_Template_Fields In Fields
                 If Field Is Nothing Then Continue For
                 Field.TemplateId = Cve_Doc
-                ' A field given no type (the satellites leave some so) is stored as text.
+                ' A field given no type (the satellites leave some so) is stored as text; a yes/no field, which they
+                ' name SINO, as a check.
                 If String.IsNullOrWhiteSpace(Field.FieldType) Then Field.FieldType = eBook.BusinessLayer.CLS_Template_Fields.TYPE_String
+                If String.Equals(Field.FieldType.Trim(), "SINO", StringComparison.OrdinalIgnoreCase) Then Field.FieldType = Functions.Constant_FieldCheck
                 ' A numeric field takes the column letter after the template's last one when it is given none (its save refuses it without).
                 If Field.Id = 0 AndAlso String.Equals(Field.FieldType?.Trim(), eBook.BusinessLayer.CLS_Template_Fields.DATA_ENTERO, StringComparison.OrdinalIgnoreCase) AndAlso String.IsNullOrWhiteSpace(Field.Letter) Then
                     Field.Letter = LORVAVEX.EVRERA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(GetLastLetter(Cve_Doc))
