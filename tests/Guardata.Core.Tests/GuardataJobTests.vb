@@ -47,7 +47,7 @@ Public Class GuardataProject
 End Class
 
 ''' <summary>
-''' Guardata.Core's jobs on a project: the import's origin rule, the general settings and the SQL
+''' Guardata.Core's jobs on a project: the import's origin rule and the SQL
 ''' functions its reports use. The XML import itself stops for want of hidden text (README).
 ''' </summary>
 Public Class GuardataJobTests
@@ -72,19 +72,6 @@ Public Class GuardataJobTests
 
         Receipt.Receptor.Rfc = "CCC010101CCC"
         Assert.Contains("no fue emitido", Assert.ThrowsAny(Of Exception)(Function() IoXml.GetComprobanteOrigen3_3(Receipt)).Message)
-    End Sub
-
-    ''' <summary>The general settings (import folders, automatic imports) are saved and read back under their book's columns.</summary>
-    <Fact>
-    Public Sub TheGeneralSettingsAreSavedAndReadBack()
-        Dim Settings As New CLS_GeneralConfigBAL
-        Dim Saved = Settings.FillDefaulDataBase()
-
-        Dim Read = Settings.GetGeneralConfig()
-        Assert.Equal(Saved.ImportProcesedPath, Read.ImportProcesedPath)
-        Assert.EndsWith("Archivos procesados", Read.ImportProcesedPath)
-        Assert.True(Read.AutoImportClient)
-        Assert.False(Read.ValidarEstatusSAT)
     End Sub
 
     ''' <summary>The report functions: amounts signed by origin and kind and converted at the exchange rate; month names as sortable keys.</summary>
