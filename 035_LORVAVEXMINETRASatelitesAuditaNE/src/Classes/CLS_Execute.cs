@@ -244,7 +244,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
 
                 string parameters1 = string.Empty;
 
-                LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL qrcode_bal = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL();
+                LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL qrcode_bal = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL();
 
                 int typeQRCode = 99;
 
