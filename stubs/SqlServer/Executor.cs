@@ -89,6 +89,21 @@ sealed class Executor
             ExecuteSql(SqlValues.ToText(args[0].Value), args.Count > 1 ? SqlValues.ToText(args[1].Value) : null, args.Skip(2).ToList());
             return 0;
         }
+        if (name.Split('.')[^1].Equals("sp_tablecollations_100", StringComparison.OrdinalIgnoreCase))
+        {
+            // SqlBulkCopy asks for the destination's columns in order; one collation serves them all
+            string table = SqlValues.ToText(args[0].Value).Split('.')[^1].Trim('[', ']', '"');
+            using var cmd = _s.Connection.CreateCommand();
+            cmd.CommandText = "SELECT cid + 1, name FROM pragma_table_xinfo(@t) WHERE hidden <> 1 ORDER BY cid";   // computed columns too, as SELECT * gives them
+            cmd.Parameters.AddWithValue("@t", table);
+            var rows = new List<object[]>();
+            using (var r = cmd.ExecuteReader())
+                while (r.Read()) rows.Add(new object[] { r.GetInt64(0), r.GetString(1), null, "SQL_Latin1_General_CP1_CI_AS" });
+            _sink.Result(new List<ColumnInfo> {
+                new() { Name = "colid", Type = TdsType.Int(4) }, new() { Name = "name", Type = TdsType.NVarChar(false) },
+                new() { Name = "tds_collation", Type = TdsType.VarBinary(false) }, new() { Name = "collation_name", Type = TdsType.NVarChar(false) } }, rows);
+            return 0;
+        }
         var proc = _s.FindProcedure(name) ?? throw new TSqlError(2812, $"Could not find stored procedure '{name}'.");
         var ps = ParseParams(proc.Params);
         foreach (var a in args.Where(a => a.Name != null && !ps.Any(p => Same(p.Name, a.Name))))

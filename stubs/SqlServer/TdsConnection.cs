@@ -146,8 +146,14 @@ sealed class TdsConnection : ISink
             switch (type)
             {
                 case TdsStream.SqlBatch:
-                    foreach (var batch in TSqlParser.Batches(r.Unicode((data.Length - r.Pos) / 2))) ex.RunBatch(batch);
+                    string text = r.Unicode((data.Length - r.Pos) / 2);
+                    var bulk = System.Text.RegularExpressions.Regex.Match(text, @"^\s*insert\s+bulk\s+(\S+)", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                    if (bulk.Success) _bulkTable = bulk.Groups[1].Value.Split('.')[^1].Trim('[', ']', '"');   // the rows follow as a bulk load
+                    else foreach (var batch in TSqlParser.Batches(text)) ex.RunBatch(batch);
                     DoneToken(DONE, 0, 0, 0);
+                    break;
+                case BulkLoad:
+                    DoneToken(DONE, DoneCount, 0, BulkInsert(r, ex));
                     break;
                 case TdsStream.Rpc:
                     Rpc(r, ex);
@@ -231,6 +237,39 @@ sealed class TdsConnection : ISink
             }
             DoneToken(DONEPROC, more ? DoneMore : (ushort)0, 0, 0);
         }
+    }
+
+    const byte BulkLoad = 7;
+    string _bulkTable;
+
+    /// <summary>
+    /// The rows of a bulk load (COLMETADATA, then a ROW token each) into the table of the "insert bulk" statement
+    /// before it, each inserted by column name; returns how many.
+    /// </summary>
+    long BulkInsert(TdsReader r, Executor ex)
+    {
+        if (r.Byte() != 0x81) throw new TSqlError(4804, "The bulk load holds no column metadata.");
+        var cols = new List<(string Name, TdsType Type)>();
+        for (int n = r.UShort(), i = 0; i < n; i++)
+        {
+            r.Int(); r.UShort();                                    // user type, flags
+            var t = TdsType.Read(r);
+            if (t.Code is TdsType.TEXT or TdsType.NTEXT or TdsType.IMAGE)
+                for (int parts = r.Byte(); parts > 0; parts--) r.Unicode(r.UShort());
+            cols.Add((r.BVarChar(), t));
+        }
+        string sql = $"INSERT INTO [{_bulkTable}] ({string.Join(", ", cols.Select(c => $"[{c.Name}]"))}) VALUES ({string.Join(", ", cols.Select((c, i) => "@p" + i))})";
+        string decl = string.Join(", ", cols.Select((c, i) => "@p" + i));
+        long count = 0;
+        ProcDepth = 1;
+        while (!r.AtEnd && r.Peek() == 0xD1)
+        {
+            r.Byte();
+            ex.ExecuteSql(sql, decl, cols.Select((c, i) => new RpcParam { Name = "@p" + i, Value = c.Type.ReadValue(r) }).ToList());
+            count++;
+        }
+        ProcDepth = 0;
+        return count;
     }
 
     void TransactionManager(TdsReader r)
