@@ -582,7 +582,7 @@ Public Class CLS_ConfiguracionInfo
 
 #End Region
 
-    Public Property CodeMask As String = String.Empty
+    Public Property CodeMask As String = "{0}"
     Public Enum eEncoding
         ASCII
         Predefinido

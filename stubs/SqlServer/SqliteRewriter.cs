@@ -280,6 +280,8 @@ sealed class SqliteRewriter
                     case "@@TRANCOUNT": o.Add(new Tok(TK.Num, _db.TranCount.ToString(), x.Space)); continue;
                     case "@@SPID": o.Add(new Tok(TK.Num, "51", x.Space)); continue;
                     case "@@VERSION": o.Add(new Tok(TK.Str, "SQL Server stand-in on SQLite", x.Space)); continue;
+                    // the version the login acknowledgement announces, 16.0.2000: major << 24 | minor << 16 | build
+                    case "@@MICROSOFTVERSION": o.Add(new Tok(TK.Num, ((16 << 24) | 2000).ToString(), x.Space)); continue;
                 }
             }
             if (x.Is("CURRENT_TIMESTAMP") && !call) { o.Add(new Tok(TK.Word, "getdate()", x.Space)); continue; }
