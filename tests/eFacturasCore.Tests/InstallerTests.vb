@@ -12,8 +12,24 @@ Public Class InstallerTests
     Public Sub TheInstallerCreatesItsBooksOnce()
         Assert.True(Project.InstallerResults(0) > 0)
         Assert.Equal(0, Project.InstallerResults(1))
-        For Each Book In {"MDL_SERIE_KEY", "ConfiguracionCertificados", "eFact_GralConfig", "eFactCancelacion"}
+        For Each Book In {"__STRUCTURE_EMISOR_FACTURAK3.3_SERIES__", "ConfiguracionCertificados", "eFact_GralConfig", "eFactCancelacion"}
             Assert.Equal(1, CInt(Project.Scalar("SELECT COUNT(*) FROM CONF_BLOQ WHERE [Name] = '" & Book & "'")))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub TheEmissionBookCheckAddsItsColumnsAndFieldsOnce()
+        For Run As Integer = 1 To 2
+            Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL().VerifyComprobanteBook()
+        Next
+        Dim Table As String = CStr(Project.Scalar("SELECT HeaderTableName FROM CONF_BLOQ WHERE [Name] = 'eFact_Cfds'"))
+        If String.IsNullOrEmpty(Table) Then Table = "T_" & CStr(Project.Scalar("SELECT Id FROM CONF_BLOQ WHERE [Name] = 'eFact_Cfds'"))
+        Dim Columns As DataTable = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable("SELECT * FROM [" & Table & "] WHERE 1 = 2", Project.ConnectionString)
+        For Each Column In {"Serie", "Comprobante", "PuntoEmision", "Notas", "NumOrdenColegio"}
+            Assert.True(Columns.Columns.Contains(Column), Column)
+        Next
+        Dim Template As Object = Project.Scalar("SELECT TemplateId FROM CONF_BLOQ WHERE [Name] = 'eFact_Cfds'")
+        Assert.Equal(1, CInt(Project.Scalar("SELECT COUNT(*) FROM DOC_GRL01 WHERE Nombre = 'Comprobante' AND Cve_Doc = " & CInt(Template))))
+        Assert.Equal(1, CInt(Project.Scalar("SELECT COUNT(*) FROM sysobjects WHERE name = '" & Table & "_basic'")))
     End Sub
 End Class
