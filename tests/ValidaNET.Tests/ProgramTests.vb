@@ -15,8 +15,8 @@ Public Class ProgramTests
     End Function
 
     ''' <summary>
-    ''' The installer's books all stand after the first run, and once after a second. (Its next step, the
-    ''' issued CFD books' column check, stops for want of the lost query text QRY_CheckXmlTemplate: see README.)
+    ''' The installer's books all stand after the first run, and once after a second. (After the issued CFD
+    ''' books' column check it stops at the operations' books, whose series book lacks a column: see README.)
     ''' </summary>
     <Fact>
     Public Sub CHKAUTO_installs_the_books_once_and_reports_its_progress()
