@@ -17,10 +17,6 @@ Public Class SqlServerStandIn
 
     Public Sub New()
         Dim Root As String = RepositoryRoot()
-        Dim Listener As New TcpListener(IPAddress.Loopback, 0)
-        Listener.Start()
-        Port = CType(Listener.LocalEndpoint, IPEndPoint).Port
-        Listener.Stop()
         Dim Dll As String = Path.Combine(Root, "stubs", "SqlServer", "bin", "Debug", "net10.0", "SqlServer.dll")
         If Not File.Exists(Dll) Then
             ' The solution build makes it; a test run of this project alone builds it here.
@@ -28,22 +24,28 @@ Public Class SqlServerStandIn
                 Build.WaitForExit()
             End Using
         End If
-        Dim Start As New ProcessStartInfo("dotnet", String.Format("""{0}"" --port {1} --data ""{2}"" --init ""{3}"" --user {4} --password ""{5}""",
-                                                                  Dll, Port, DataFolder, Path.Combine(Root, "database"), User, Password)) With {.UseShellExecute = False}
-        Server = Process.Start(Start)
-        Dim Deadline As DateTime = DateTime.Now.AddSeconds(60)
-        Do
-            If Server.HasExited Then Throw New InvalidOperationException("The SQL Server stand-in stopped with code " & Server.ExitCode)
-            Try
-                Using Probe As New TcpClient()
-                    Probe.Connect(IPAddress.Loopback, Port)
-                    Exit Do
-                End Using
-            Catch ex As SocketException
-                If DateTime.Now > Deadline Then Throw
-                Threading.Thread.Sleep(200)
-            End Try
-        Loop
+        ' The stand-in says on its output when it listens: a port that another test's stand-in took between the probe and
+        ' the start makes it stop, and another free port is tried, so that no test talks to another's server.
+        For Attempt As Integer = 1 To 5
+            Dim Listener As New TcpListener(IPAddress.Loopback, 0)
+            Listener.Start()
+            Port = CType(Listener.LocalEndpoint, IPEndPoint).Port
+            Listener.Stop()
+            Dim Start As New ProcessStartInfo("dotnet", String.Format("""{0}"" --port {1} --data ""{2}"" --init ""{3}"" --user {4} --password ""{5}""",
+                                                                      Dll, Port, DataFolder, Path.Combine(Root, "database"), User, Password)) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            Dim Listening As New Threading.ManualResetEvent(False)
+            Server = New Process With {.StartInfo = Start}
+            AddHandler Server.OutputDataReceived, Sub(Sender, Line) If Line.Data IsNot Nothing AndAlso Line.Data.Contains("listening on") Then Listening.Set()
+            Server.Start()
+            Server.BeginOutputReadLine()
+            Dim Deadline As DateTime = DateTime.Now.AddSeconds(60)
+            Do Until Listening.WaitOne(200)
+                If Server.HasExited Then Exit Do
+                If DateTime.Now > Deadline Then Throw New TimeoutException("The SQL Server stand-in did not start listening")
+            Loop
+            If Listening.WaitOne(0) Then Exit Sub
+        Next
+        Throw New InvalidOperationException("The SQL Server stand-in stopped with code " & Server.ExitCode)
     End Sub
 
     Public Function ConnectionString(ByVal Database As String, Optional ByVal LoginPassword As String = Password) As String
