@@ -81,6 +81,11 @@ Namespace Business
                 Return _BookName6
             End Get
         End Property
+        Public Overridable ReadOnly Property BookName7() As String
+            Get
+                Return Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.CLS_ComplementosPagosDAL.m_BookName7
+            End Get
+        End Property
         'Agregar Library 
         Private _fieldName = New CLS_ComplementosPagosInfo.FieldNames
         ''' <summary>
@@ -123,6 +128,7 @@ Namespace Business
                 Return _fieldName6
             End Get
         End Property
+        Public Overridable ReadOnly Property FieldName7() As New CLS_PagosTotales.FieldNames
 
         Public Overridable ReadOnly Property Modulo() As String
             Get

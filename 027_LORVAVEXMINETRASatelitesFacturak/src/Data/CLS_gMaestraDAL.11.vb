@@ -66,19 +66,19 @@ Partial Public Class CLS_gMaestraDAL
                 varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.AcuseCancelado, .AcuseCancelado, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.ISHPorcentaje, CStr(.ISHPorcentaje), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.ISHImporte, CStr(.ISHImporte), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.Sucursal, CStr(.Sucursal), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Sucursal, CStr(.Sucursal), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Descuento, CStr(.Descuento), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.VersionCFDI, .VersionCFDI, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.VersionCFDI, .VersionCFDI, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.FormaDePago, .FormaDePago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.MetodoDePago, .MetodoDePago, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.LugarExpedicion, .LugarExpedicion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.LugarExpedicion, .LugarExpedicion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
                 '' factura global
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.Observaciones1, .Observaciones1, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.Observaciones2, .Observaciones2, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.Observaciones3, .Observaciones3, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.Observaciones4, .Observaciones4, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(Entity.CLS_gMaestraInfo.FieldNames.Observaciones5, .Observaciones5, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Observaciones1, .Observaciones1, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Observaciones2, .Observaciones2, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Observaciones3, .Observaciones3, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Observaciones4, .Observaciones4, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Observaciones5, .Observaciones5, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 Dim varBook As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
 
                 ' The lookup object reads the header table name through hi, but the insert itself

@@ -34,7 +34,7 @@ Partial Public Class CLS_gMaestraDAL
         If Not String.IsNullOrEmpty(Me.strHeaderTable) Then
             ' Quotes are doubled so an apostrophe in UUID stays inside the literal. A null UUID is
             ' searched as an empty string.
-            Dim strSQL As String = String.Format(BaseSelect & " where {1} = '{2}'", strHeaderTable, CLS_gMaestraInfo.FieldNames.uuid, If(UUID, String.Empty).Replace("'", "''"))
+            Dim strSQL As String = String.Format(BaseSelect & " where {1} = '{2}'", strHeaderTable, FieldName.uuid, If(UUID, String.Empty).Replace("'", "''"))
             Dim dt As DataTable = Transaction.ExecuteDatable(strSQL)
 
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
@@ -78,7 +78,7 @@ Partial Public Class CLS_gMaestraDAL
             strHeaderTable = cls_eBOOK.GetHeaderTableName(BookName)
 
             If Not String.IsNullOrEmpty(Me.strHeaderTable) Then
-                Dim intComprobante As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("SELECT ID FROM {0} WHERE {1} = '{2}'", strHeaderTable, CLS_gMaestraInfo.FieldNames.uuid, If(UUID, String.Empty).Replace("'", "''")), ConnectionString, 0))
+                Dim intComprobante As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("SELECT ID FROM {0} WHERE {1} = '{2}'", strHeaderTable, FieldName.uuid, If(UUID, String.Empty).Replace("'", "''")), ConnectionString, 0))
 
                 Return intComprobante
             End If
@@ -100,7 +100,7 @@ Partial Public Class CLS_gMaestraDAL
 
             Dim strFechaInicial As String = FechaInicial.ToString("yyyy/MM/dd")
             Dim strFechaFinal As String = FechaFinal.ToString("yyyy/MM/dd")
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(BaseSelect & " where {1} between '{2}' and  '{3}' ", strHeaderTable, CLS_gMaestraInfo.FieldNames.FechaTimbrado, strFechaInicial, strFechaFinal), ConnectionString)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(BaseSelect & " where {1} between '{2}' and  '{3}' ", strHeaderTable, FieldName.FechaTimbrado, strFechaInicial, strFechaFinal), ConnectionString)
 
             ' Returns Nothing rather than an empty list when no rows fall in the range.
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
@@ -239,8 +239,8 @@ Partial Public Class CLS_gMaestraDAL
             If Not String.IsNullOrEmpty(Me.strHeaderTable) Then
                 ' Both filters start as "Origen IS NOT NULL" so that the combined clause stays
                 ' valid SQL when neither user restriction applies.
-                Dim strSubtotalReemplazo As String = String.Format("{0} IS NOT NULL", CLS_gMaestraInfo.FieldNames.Origen)
-                Dim strDecuentoReemplazo As String = String.Format("{0} IS NOT NULL", CLS_gMaestraInfo.FieldNames.Origen)
+                Dim strSubtotalReemplazo As String = String.Format("{0} IS NOT NULL", FieldName.Origen)
+                Dim strDecuentoReemplazo As String = String.Format("{0} IS NOT NULL", FieldName.Origen)
 
                 ' The restriction flags are read from the Usuarios table through the system
                 ' connection, not the book connection. A null Iniciales is treated as an empty
@@ -248,13 +248,13 @@ Partial Public Class CLS_gMaestraDAL
                 If CInt(SqlHelper.ExecuteScalar(String.Format("SELECT COUNT(*) FROM Usuarios WHERE Iniciales = '{0}' AND RestringirSerie = 1", If([GLOBAL].gUsuario.Iniciales, String.Empty).Replace("'", "''")), [GLOBAL].CONFIG.SystemConnectionString)) > 0 Then
                     ' A user with RestringirSerie only sees series that begin with their initials.
                     ' For example, initials AB give Serie LIKE 'AB%'.
-                    strSubtotalReemplazo = strSubtotalReemplazo & String.Format(" and {0} LIKE '{1}%'", CLS_gMaestraInfo.FieldNames.Serie, If([GLOBAL].gUsuario.Iniciales, String.Empty).Replace("'", "''"))
+                    strSubtotalReemplazo = strSubtotalReemplazo & String.Format(" and {0} LIKE '{1}%'", FieldName.Serie, If([GLOBAL].gUsuario.Iniciales, String.Empty).Replace("'", "''"))
                 End If
 
                 If CInt(SqlHelper.ExecuteScalar(String.Format("SELECT COUNT(*) FROM Usuarios WHERE Iniciales = '{0}' AND RestringirRFC = 1", If([GLOBAL].gUsuario.Iniciales, String.Empty).Replace("'", "''")), [GLOBAL].CONFIG.SystemConnectionString)) > 0 Then
                     ' A user with RestringirRFC only sees receiver RFCs that begin with their
                     ' initials.
-                    strDecuentoReemplazo = strDecuentoReemplazo & String.Format(" and {0} LIKE '{1}%'", CLS_gMaestraInfo.FieldNames.RFCReceptor, If([GLOBAL].gUsuario.Iniciales, String.Empty).Replace("'", "''"))
+                    strDecuentoReemplazo = strDecuentoReemplazo & String.Format(" and {0} LIKE '{1}%'", FieldName.RFCReceptor, If([GLOBAL].gUsuario.Iniciales, String.Empty).Replace("'", "''"))
                 End If
 
                 ' With no restrictions this produces " and (Origen IS NOT NULL) and (Origen IS NOT
@@ -268,33 +268,33 @@ Partial Public Class CLS_gMaestraDAL
                 End If
 
                 Dim vSql As New System.Text.StringBuilder
-                vSql.AppendLine(String.Format("Select {0},{1},{2},{3},{4},", CLS_gMaestraInfo.FieldNames.ID, CLS_gMaestraInfo.FieldNames.AgrupacionId, CLS_gMaestraInfo.FieldNames.Año, CLS_gMaestraInfo.FieldNames.Cancelado, CLS_gMaestraInfo.FieldNames.CanceladoContabilizado))
-                vSql.AppendLine(String.Format("{0},{1},{2},{3},", CLS_gMaestraInfo.FieldNames.ClaveNomina, CLS_gMaestraInfo.FieldNames.FechaFacturacion, CLS_gMaestraInfo.FieldNames.FechaGeneracionPoliza, CLS_gMaestraInfo.FieldNames.FechaPago))
-                vSql.AppendLine(String.Format("{0},{1},{2},{3},{4},", CLS_gMaestraInfo.FieldNames.FechaTimbrado, CLS_gMaestraInfo.FieldNames.Folio, CLS_gMaestraInfo.FieldNames.IdPDF, CLS_gMaestraInfo.FieldNames.Informacion, CLS_gMaestraInfo.FieldNames.IsValid))
+                vSql.AppendLine(String.Format("Select {0},{1},{2},{3},{4},", FieldName.ID, FieldName.AgrupacionId, FieldName.Año, FieldName.Cancelado, FieldName.CanceladoContabilizado))
+                vSql.AppendLine(String.Format("{0},{1},{2},{3},", FieldName.ClaveNomina, FieldName.FechaFacturacion, FieldName.FechaGeneracionPoliza, FieldName.FechaPago))
+                vSql.AppendLine(String.Format("{0},{1},{2},{3},{4},", FieldName.FechaTimbrado, FieldName.Folio, FieldName.IdPDF, FieldName.Informacion, FieldName.IsValid))
                 ' Amounts in another currency are converted by TipoDeCambio and aliased back to
                 ' the original column name, so rows are read under the same names. For example,
                 ' Iva 16 USD at 17.5 becomes 280.
-                vSql.AppendLine(String.Format("CASE WHEN {2} <> 'MXN' THEN {0} * {5} ELSE {0} END AS {0},{1},{2},{3},{4},", CLS_gMaestraInfo.FieldNames.Iva, CLS_gMaestraInfo.FieldNames.Mes, CLS_gMaestraInfo.FieldNames.Moneda, CLS_gMaestraInfo.FieldNames.Origen, CLS_gMaestraInfo.FieldNames.PeriodicidadPago, CLS_gMaestraInfo.FieldNames.TipoDeCambio))
-                vSql.AppendLine(String.Format("{0},{1},{2},{3},{4},", CLS_gMaestraInfo.FieldNames.PolizaGenerada, CLS_gMaestraInfo.FieldNames.RazonSocialEmisor, CLS_gMaestraInfo.FieldNames.RazonSocialReceptor, CLS_gMaestraInfo.FieldNames.RFCEmisor, CLS_gMaestraInfo.FieldNames.RFCReceptor))
+                vSql.AppendLine(String.Format("CASE WHEN {2} <> 'MXN' THEN {0} * {5} ELSE {0} END AS {0},{1},{2},{3},{4},", FieldName.Iva, FieldName.Mes, FieldName.Moneda, FieldName.Origen, FieldName.PeriodicidadPago, FieldName.TipoDeCambio))
+                vSql.AppendLine(String.Format("{0},{1},{2},{3},{4},", FieldName.PolizaGenerada, FieldName.RazonSocialEmisor, FieldName.RazonSocialReceptor, FieldName.RFCEmisor, FieldName.RFCReceptor))
                 ' Subtotal gets the same conversion. For example, 100 USD at 17.5 becomes 1750.
-                vSql.AppendLine(String.Format("{0},CASE WHEN {5} <> 'MXN' THEN {1} * {3} ELSE {1} END AS {1},{2},{3},{4},", CLS_gMaestraInfo.FieldNames.Serie, CLS_gMaestraInfo.FieldNames.Subtotal, CLS_gMaestraInfo.FieldNames.TipoComprobante, CLS_gMaestraInfo.FieldNames.TipoDeCambio, CLS_gMaestraInfo.FieldNames.TipoNomina, CLS_gMaestraInfo.FieldNames.Moneda))
-                vSql.AppendLine(String.Format("CASE WHEN {3} <> 'MXN' THEN {0} * {2} ELSE {0} END AS {0},{1},", CLS_gMaestraInfo.FieldNames.Total, CLS_gMaestraInfo.FieldNames.uuid, CLS_gMaestraInfo.FieldNames.TipoDeCambio, CLS_gMaestraInfo.FieldNames.Moneda))
-                vSql.AppendLine(String.Format("{0},", CLS_gMaestraInfo.FieldNames.AcuseCancelado))
-                vSql.AppendLine(String.Format("{0},", CLS_gMaestraInfo.FieldNames.Descuento))
-                vSql.AppendLine(String.Format("{0},", CLS_gMaestraInfo.FieldNames.ISHPorcentaje))
-                vSql.AppendLine(String.Format("{0},", CLS_gMaestraInfo.FieldNames.ISHImporte))
-                vSql.AppendLine(String.Format("{0},", CLS_gMaestraInfo.FieldNames.VersionCFDI))
-                vSql.AppendLine(String.Format("{0},", CLS_gMaestraInfo.FieldNames.FormaDePago))
+                vSql.AppendLine(String.Format("{0},CASE WHEN {5} <> 'MXN' THEN {1} * {3} ELSE {1} END AS {1},{2},{3},{4},", FieldName.Serie, FieldName.Subtotal, FieldName.TipoComprobante, FieldName.TipoDeCambio, FieldName.TipoNomina, FieldName.Moneda))
+                vSql.AppendLine(String.Format("CASE WHEN {3} <> 'MXN' THEN {0} * {2} ELSE {0} END AS {0},{1},", FieldName.Total, FieldName.uuid, FieldName.TipoDeCambio, FieldName.Moneda))
+                vSql.AppendLine(String.Format("{0},", FieldName.AcuseCancelado))
+                vSql.AppendLine(String.Format("{0},", FieldName.Descuento))
+                vSql.AppendLine(String.Format("{0},", FieldName.ISHPorcentaje))
+                vSql.AppendLine(String.Format("{0},", FieldName.ISHImporte))
+                vSql.AppendLine(String.Format("{0},", FieldName.VersionCFDI))
+                vSql.AppendLine(String.Format("{0},", FieldName.FormaDePago))
                 ' There is no trailing comma here; the following columns start with a comma, so
                 ' the list stays valid whether or not XML is added.
-                vSql.AppendLine(String.Format("{0}", CLS_gMaestraInfo.FieldNames.MetodoDePago))
-                vSql.AppendLine(String.Format(",{0}", CLS_gMaestraInfo.FieldNames.EstatusSAT))
+                vSql.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
+                vSql.AppendLine(String.Format(",{0}", FieldName.EstatusSAT))
                 If IncludeXML Then
-                    vSql.AppendLine(String.Format(",{0}", CLS_gMaestraInfo.FieldNames.XML))
+                    vSql.AppendLine(String.Format(",{0}", FieldName.XML))
                 End If
                 ' Mes is compared as a quoted string and Año as an unquoted integer. Origen always
                 ' passes through BuildLiteralList before it reaches the IN list.
-                vSql.AppendLine(String.Format("from {0} Where Mes = '{1}' and Año = {2} and {3} IN ({4}){5}", strHeaderTable, If(Mes, String.Empty).Replace("'", "''"), Anio, CLS_gMaestraInfo.FieldNames.Origen, BuildLiteralList(Origen), strTmp))
+                vSql.AppendLine(String.Format("from {0} Where Mes = '{1}' and Año = {2} and {3} IN ({4}){5}", strHeaderTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Origen, BuildLiteralList(Origen), strTmp))
 
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(vSql.ToString, ConnectionString)
 

@@ -360,20 +360,20 @@ Partial Public Class CLS_gMaestraDAL
                 Dim sb As New StringBuilder
 
                 With sb
-                    .AppendLine(String.Format("Select {0}, {1}, {2}, {3}, {4}", CLS_gMaestraInfo.FieldNames.ID, CLS_gMaestraInfo.FieldNames.AgrupacionId, CLS_gMaestraInfo.FieldNames.Año, CLS_gMaestraInfo.FieldNames.Cancelado, CLS_gMaestraInfo.FieldNames.CanceladoContabilizado))
-                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}", CLS_gMaestraInfo.FieldNames.ClaveNomina, CLS_gMaestraInfo.FieldNames.FechaFacturacion, CLS_gMaestraInfo.FieldNames.FechaGeneracionPoliza, CLS_gMaestraInfo.FieldNames.FechaPago))
-                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", CLS_gMaestraInfo.FieldNames.FechaTimbrado, CLS_gMaestraInfo.FieldNames.Folio, CLS_gMaestraInfo.FieldNames.IdPDF, CLS_gMaestraInfo.FieldNames.Informacion, CLS_gMaestraInfo.FieldNames.IsValid))
-                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", CLS_gMaestraInfo.FieldNames.Iva, CLS_gMaestraInfo.FieldNames.Mes, CLS_gMaestraInfo.FieldNames.Moneda, CLS_gMaestraInfo.FieldNames.Origen, CLS_gMaestraInfo.FieldNames.PeriodicidadPago))
-                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", CLS_gMaestraInfo.FieldNames.PolizaGenerada, CLS_gMaestraInfo.FieldNames.RazonSocialEmisor, CLS_gMaestraInfo.FieldNames.RazonSocialReceptor, CLS_gMaestraInfo.FieldNames.RFCEmisor, CLS_gMaestraInfo.FieldNames.RFCReceptor))
-                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", CLS_gMaestraInfo.FieldNames.Serie, CLS_gMaestraInfo.FieldNames.Subtotal, CLS_gMaestraInfo.FieldNames.TipoComprobante, CLS_gMaestraInfo.FieldNames.TipoDeCambio, CLS_gMaestraInfo.FieldNames.TipoNomina))
-                    .AppendLine(String.Format(",{0}, {1}", CLS_gMaestraInfo.FieldNames.Total, CLS_gMaestraInfo.FieldNames.uuid))
+                    .AppendLine(String.Format("Select {0}, {1}, {2}, {3}, {4}", FieldName.ID, FieldName.AgrupacionId, FieldName.Año, FieldName.Cancelado, FieldName.CanceladoContabilizado))
+                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}", FieldName.ClaveNomina, FieldName.FechaFacturacion, FieldName.FechaGeneracionPoliza, FieldName.FechaPago))
+                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", FieldName.FechaTimbrado, FieldName.Folio, FieldName.IdPDF, FieldName.Informacion, FieldName.IsValid))
+                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", FieldName.Iva, FieldName.Mes, FieldName.Moneda, FieldName.Origen, FieldName.PeriodicidadPago))
+                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", FieldName.PolizaGenerada, FieldName.RazonSocialEmisor, FieldName.RazonSocialReceptor, FieldName.RFCEmisor, FieldName.RFCReceptor))
+                    .AppendLine(String.Format(",{0}, {1}, {2}, {3}, {4}", FieldName.Serie, FieldName.Subtotal, FieldName.TipoComprobante, FieldName.TipoDeCambio, FieldName.TipoNomina))
+                    .AppendLine(String.Format(",{0}, {1}", FieldName.Total, FieldName.uuid))
 
-                    .AppendLine(String.Format(",{0}", CLS_gMaestraInfo.FieldNames.ISHPorcentaje))
-                    .AppendLine(String.Format(",{0}", CLS_gMaestraInfo.FieldNames.ISHImporte))
-                    .AppendLine(String.Format(",{0}", CLS_gMaestraInfo.FieldNames.VersionCFDI))
-                    .AppendLine(String.Format(",{0}", CLS_gMaestraInfo.FieldNames.FormaDePago))
+                    .AppendLine(String.Format(",{0}", FieldName.ISHPorcentaje))
+                    .AppendLine(String.Format(",{0}", FieldName.ISHImporte))
+                    .AppendLine(String.Format(",{0}", FieldName.VersionCFDI))
+                    .AppendLine(String.Format(",{0}", FieldName.FormaDePago))
                     .AppendLine(String.Format(",{0}", ""))
-                    .AppendLine(String.Format(",{0}", CLS_gMaestraInfo.FieldNames.MetodoDePago))
+                    .AppendLine(String.Format(",{0}", FieldName.MetodoDePago))
                     ' Año and Mes are bound as @Anio and @Mes by ExecuteDatatableByMesAnio, so the
                     ' text must keep those two names.
                     .AppendLine(String.Format("From {0} Where Año = @Anio AND Mes = @Mes", mTableName))
@@ -398,7 +398,7 @@ Partial Public Class CLS_gMaestraDAL
 
     ''' <summary>
     ''' This builds the same query as the overload above, but reads column names from the FieldName
-    ''' instance instead of through the type. Its column list has one entry fewer between
+    ''' instance passed in instead of the class's own. Its column list has one entry fewer between
     ''' FormaDePago and MetodoDePago.
     ''' </summary>
     Public Function GetEntityObjectsbyMesAñoDt(ByVal Mes As String, ByVal Anio As Integer, FieldName As CLS_gMaestraInfo.FieldNames) As DataTable

@@ -168,281 +168,282 @@ Public Class CLS_gMaestraInfo
 
     ''' <summary>
     ''' Each property returns its own name through NameOf, so renaming a property here also renames
-    ''' the text it returns.
+    ''' the text it returns. The properties are Overridable, so a derived class can return other
+    ''' names without changing callers that hold a FieldNames reference.
     ''' </summary>
     Public Class FieldNames
-        Public Shared ReadOnly Property ID As String
+        Public Overridable ReadOnly Property ID As String
             Get
                 Return NameOf(ID)
             End Get
         End Property
-        Public Shared ReadOnly Property EstatusSAT As String
+        Public Overridable ReadOnly Property EstatusSAT As String
             Get
                 Return NameOf(EstatusSAT)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaIniSAT As String
+        Public Overridable ReadOnly Property FechaIniSAT As String
             Get
                 Return NameOf(FechaIniSAT)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaUltSAT As String
+        Public Overridable ReadOnly Property FechaUltSAT As String
             Get
                 Return NameOf(FechaUltSAT)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaPago As String
+        Public Overridable ReadOnly Property FechaPago As String
             Get
                 Return NameOf(FechaPago)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaFacturacion As String
+        Public Overridable ReadOnly Property FechaFacturacion As String
             Get
                 Return NameOf(FechaFacturacion)
             End Get
         End Property
-        Public Shared ReadOnly Property PeriodicidadPago As String
+        Public Overridable ReadOnly Property PeriodicidadPago As String
             Get
                 Return NameOf(PeriodicidadPago)
             End Get
         End Property
-        Public Shared ReadOnly Property TipoNomina As String
+        Public Overridable ReadOnly Property TipoNomina As String
             Get
                 Return NameOf(TipoNomina)
             End Get
         End Property
-        Public Shared ReadOnly Property IsValid As String
+        Public Overridable ReadOnly Property IsValid As String
             Get
                 Return NameOf(IsValid)
             End Get
         End Property
-        Public Shared ReadOnly Property Cancelado As String
+        Public Overridable ReadOnly Property Cancelado As String
             Get
                 Return NameOf(Cancelado)
             End Get
         End Property
-        Public Shared ReadOnly Property AcuseCancelado As String
+        Public Overridable ReadOnly Property AcuseCancelado As String
             Get
                 Return NameOf(AcuseCancelado)
             End Get
         End Property
-        Public Shared ReadOnly Property Moneda As String
+        Public Overridable ReadOnly Property Moneda As String
             Get
                 Return NameOf(Moneda)
             End Get
         End Property
-        Public Shared ReadOnly Property Informacion As String
+        Public Overridable ReadOnly Property Informacion As String
             Get
                 Return NameOf(Informacion)
             End Get
         End Property
-        Public Shared ReadOnly Property Año As String
+        Public Overridable ReadOnly Property Año As String
             Get
                 Return NameOf(Año)
             End Get
         End Property
-        Public Shared ReadOnly Property Mes As String
+        Public Overridable ReadOnly Property Mes As String
             Get
                 Return NameOf(Mes)
             End Get
         End Property
-        Public Shared ReadOnly Property Addenda As String
+        Public Overridable ReadOnly Property Addenda As String
             Get
                 Return NameOf(Addenda)
             End Get
         End Property
-        Public Shared ReadOnly Property AgrupacionId As String
+        Public Overridable ReadOnly Property AgrupacionId As String
             Get
                 Return NameOf(AgrupacionId)
             End Get
         End Property
-        Public Shared ReadOnly Property TipoComprobante As String
+        Public Overridable ReadOnly Property TipoComprobante As String
             Get
                 Return NameOf(TipoComprobante)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaTimbrado As String
+        Public Overridable ReadOnly Property FechaTimbrado As String
             Get
                 Return NameOf(FechaTimbrado)
             End Get
         End Property
-        Public Shared ReadOnly Property Origen As String
+        Public Overridable ReadOnly Property Origen As String
             Get
                 Return NameOf(Origen)
             End Get
         End Property
-        Public Shared ReadOnly Property uuid As String
+        Public Overridable ReadOnly Property uuid As String
             Get
                 Return NameOf(uuid)
             End Get
         End Property
-        Public Shared ReadOnly Property Serie As String
+        Public Overridable ReadOnly Property Serie As String
             Get
                 Return NameOf(Serie)
             End Get
         End Property
-        Public Shared ReadOnly Property Folio As String
+        Public Overridable ReadOnly Property Folio As String
             Get
                 Return NameOf(Folio)
             End Get
         End Property
-        Public Shared ReadOnly Property RFCEmisor As String
+        Public Overridable ReadOnly Property RFCEmisor As String
             Get
                 Return NameOf(RFCEmisor)
             End Get
         End Property
-        Public Shared ReadOnly Property RFCReceptor As String
+        Public Overridable ReadOnly Property RFCReceptor As String
             Get
                 Return NameOf(RFCReceptor)
             End Get
         End Property
-        Public Shared ReadOnly Property RazonSocialEmisor As String
+        Public Overridable ReadOnly Property RazonSocialEmisor As String
             Get
                 Return NameOf(RazonSocialEmisor)
             End Get
         End Property
-        Public Shared ReadOnly Property RazonSocialReceptor As String
+        Public Overridable ReadOnly Property RazonSocialReceptor As String
             Get
                 Return NameOf(RazonSocialReceptor)
             End Get
         End Property
-        Public Shared ReadOnly Property Subtotal As String
+        Public Overridable ReadOnly Property Subtotal As String
             Get
                 Return NameOf(Subtotal)
             End Get
         End Property
-        Public Shared ReadOnly Property Descuento As String
+        Public Overridable ReadOnly Property Descuento As String
             Get
                 Return NameOf(Descuento)
             End Get
         End Property
-        Public Shared ReadOnly Property Iva As String
+        Public Overridable ReadOnly Property Iva As String
             Get
                 Return NameOf(Iva)
             End Get
         End Property
-        Public Shared ReadOnly Property Total As String
+        Public Overridable ReadOnly Property Total As String
             Get
                 Return NameOf(Total)
             End Get
         End Property
-        Public Shared ReadOnly Property XML As String
+        Public Overridable ReadOnly Property XML As String
             Get
                 Return NameOf(XML)
             End Get
         End Property
-        Public Shared ReadOnly Property IdPDF As String
+        Public Overridable ReadOnly Property IdPDF As String
             Get
                 Return NameOf(IdPDF)
             End Get
         End Property
-        Public Shared ReadOnly Property TipoDeCambio As String
+        Public Overridable ReadOnly Property TipoDeCambio As String
             Get
                 Return NameOf(TipoDeCambio)
             End Get
         End Property
-        Public Shared ReadOnly Property ClaveNomina As String
+        Public Overridable ReadOnly Property ClaveNomina As String
             Get
                 Return NameOf(ClaveNomina)
             End Get
         End Property
-        Public Shared ReadOnly Property PolizaGenerada As String
+        Public Overridable ReadOnly Property PolizaGenerada As String
             Get
                 Return NameOf(PolizaGenerada)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaGeneracionPoliza As String
+        Public Overridable ReadOnly Property FechaGeneracionPoliza As String
             Get
                 Return NameOf(FechaGeneracionPoliza)
             End Get
         End Property
-        Public Shared ReadOnly Property CanceladoContabilizado As String
+        Public Overridable ReadOnly Property CanceladoContabilizado As String
             Get
                 Return NameOf(CanceladoContabilizado)
             End Get
         End Property
-        Public Shared ReadOnly Property ISHPorcentaje As String
+        Public Overridable ReadOnly Property ISHPorcentaje As String
             Get
                 Return NameOf(ISHPorcentaje)
             End Get
         End Property
-        Public Shared ReadOnly Property ISHImporte As String
+        Public Overridable ReadOnly Property ISHImporte As String
             Get
                 Return NameOf(ISHImporte)
             End Get
         End Property
-        Public Shared ReadOnly Property Sucursal As String
+        Public Overridable ReadOnly Property Sucursal As String
             Get
                 Return NameOf(Sucursal)
             End Get
         End Property
-        Public Shared ReadOnly Property VersionCFDI As String
+        Public Overridable ReadOnly Property VersionCFDI As String
             Get
                 Return NameOf(VersionCFDI)
             End Get
         End Property
-        Public Shared ReadOnly Property Version As String
+        Public Overridable ReadOnly Property Version As String
             Get
                 Return NameOf(VersionCFDI)
             End Get
         End Property
-        Public Shared ReadOnly Property FormaDePago As String
+        Public Overridable ReadOnly Property FormaDePago As String
             Get
                 Return NameOf(FormaDePago)
             End Get
         End Property
-        Public Shared ReadOnly Property MetodoDePago As String
+        Public Overridable ReadOnly Property MetodoDePago As String
             Get
                 Return NameOf(MetodoDePago)
             End Get
         End Property
-        Public Shared ReadOnly Property MontoPago As String
+        Public Overridable ReadOnly Property MontoPago As String
             Get
                 Return NameOf(MontoPago)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaCancelacion As String
+        Public Overridable ReadOnly Property FechaCancelacion As String
             Get
                 Return NameOf(FechaCancelacion)
             End Get
         End Property
-        Public Shared ReadOnly Property FechaCambioEstatus As String
+        Public Overridable ReadOnly Property FechaCambioEstatus As String
             Get
                 Return NameOf(FechaCambioEstatus)
             End Get
         End Property
-        Public Shared ReadOnly Property LugarExpedicion As String
+        Public Overridable ReadOnly Property LugarExpedicion As String
             Get
                 Return NameOf(LugarExpedicion)
             End Get
         End Property
         'Columnas nuevas integracion validacfdi
-        Public Shared ReadOnly Property DeduccionImporteSAT As String
+        Public Overridable ReadOnly Property DeduccionImporteSAT As String
             Get
                 Return NameOf(DeduccionImporteSAT)
             End Get
         End Property
-        Public Shared ReadOnly Property Observaciones1 As String
+        Public Overridable ReadOnly Property Observaciones1 As String
             Get
                 Return NameOf(Observaciones1)
             End Get
         End Property
-        Public Shared ReadOnly Property Observaciones2 As String
+        Public Overridable ReadOnly Property Observaciones2 As String
             Get
                 Return NameOf(Observaciones2)
             End Get
         End Property
-        Public Shared ReadOnly Property Observaciones3 As String
+        Public Overridable ReadOnly Property Observaciones3 As String
             Get
                 Return NameOf(Observaciones3)
             End Get
         End Property
-        Public Shared ReadOnly Property Observaciones4 As String
+        Public Overridable ReadOnly Property Observaciones4 As String
             Get
                 Return NameOf(Observaciones4)
             End Get
         End Property
-        Public Shared ReadOnly Property Observaciones5 As String
+        Public Overridable ReadOnly Property Observaciones5 As String
             Get
                 Return NameOf(Observaciones5)
             End Get
