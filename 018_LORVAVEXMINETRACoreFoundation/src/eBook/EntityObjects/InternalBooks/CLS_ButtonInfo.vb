@@ -203,6 +203,11 @@ Namespace eBook.EntityObjects.InternalBooks
         <DisplayName("Uso del Botón")>
         Public Property Description As String = String.Empty
 
+        ''' <summary>The key by which the satellites find their own button again (SYNCSATDASH...).</summary>
+        <Category("Datos")>
+        <DisplayName("Código del Botón")>
+        Public Property Code As String = String.Empty
+
         <Category("Datos")>
         <Description("Indica el...")>
         <Browsable(True)>
