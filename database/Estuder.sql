@@ -65,6 +65,7 @@ CREATE TABLE [DBNIVMEN00] (
     [Id] INT IDENTITY(1,1) PRIMARY KEY,
     [IdPadre00] INT NULL,
     [Claves00] NVARCHAR(MAX) NULL,
+    [UniqueName00] NVARCHAR(MAX) NULL,
     [Opcion00] NVARCHAR(MAX) NULL,
     [Description] NVARCHAR(MAX) NULL,
     [Activa00] BIT NULL,

@@ -61,7 +61,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     dataInfo.ExeParameters = "";
                     dataInfo.OptionTypeId = optionType.ToString();
                     dataInfo.Order = 1;
-                    dataInfo.ProcessType = CLS_ButtonInfo.eType.MINETRA;
+                    dataInfo.ProcessType = CLS_ButtonInfo.eType.Minetra;
                     // &ID in the parameters is filled in by the caller at run time with the
                     // selected row's id.
                     dataInfo.MinetraParameters = "FILTER_RESP01=&ID";
@@ -235,7 +235,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 dataInfo.AllowNew = false;
                 dataInfo.Code = "eTRABAJADORES";
                 dataInfo.Title = "Trabajadores";
-                dataInfo.SourceType = CLS_SubsetInfo.eSubSetSourceType.REPORT;
+                dataInfo.SourceType = CLS_SubsetInfo.eSubSetSourceType.Report;
                 // The report is created or looked up first so that the subset can point to its id.
                 dataInfo.SourceId = getorCreateReportTrabajador();
                 dataInfo.DisplayEmailButton = false;
@@ -263,7 +263,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 dataInfo.AllowNew = false;
                 dataInfo.Code = "GetNominasXTrabajador";
                 dataInfo.Title = "Nómina";
-                dataInfo.SourceType = CLS_SubsetInfo.eSubSetSourceType.REPORT;
+                dataInfo.SourceType = CLS_SubsetInfo.eSubSetSourceType.Report;
                 dataInfo.SourceId = getorCreateReportNominaXTrabajador();
                 dataInfo.DisplayEmailButton = false;
                 dataInfo.DisplayExcelButton = true;

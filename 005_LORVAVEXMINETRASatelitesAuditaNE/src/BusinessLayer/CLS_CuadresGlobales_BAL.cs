@@ -444,7 +444,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         oCLS_ButtonInfo.ProgramSectionName = CLS_ButtonInfo.eSectionProgramName.BUTTON.ToString();
                         oCLS_ButtonInfo.Prompt = "Ver faltantes.";
                         oCLS_ButtonInfo.ProcessType = CLS_ButtonInfo.eType.Invoke;
-                        oCLS_ButtonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.SUBSET;
+                        oCLS_ButtonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Subset;
                         oCLS_ButtonInfo.Description = "Permite ver los comprobantes que faltan por descargar.";
                         oCLS_ButtonInfo.OptionTypeId = Convert.ToString(oSubsetInfo.Id);
                         oCLS_ButtonInfo.Order = 1;

@@ -54,10 +54,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     GroupKey = _ButtonInfo.GroupKey,
                     Enabled = _ButtonInfo.Enabled,
                     UpdateAfterExecution = _ButtonInfo.UpdateAfterExecution,
-                    ConsoftParameters = _ButtonInfo.ConsoftParameters,
+                    MinetraParameters = _ButtonInfo.MinetraParameters,
 
                     OptionTypeId = _ButtonInfo.OptionTypeId,
-                    ConsoftOptionType = _ButtonInfo.ConsoftOptionType,
+                    MinetraOptionType = _ButtonInfo.MinetraOptionType,
 
                     ExeParameters = _ButtonInfo.ExeParameters,
                     ProcessType = _ButtonInfo.ProcessType,
@@ -262,8 +262,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // The buttons are attached to the saved configuration id, with "Exportar Excel" at
                 // order 0 and "Ver XML" at order 1. "Ver XML" passes the row's UUID through the
                 // &UUID token.
-                _ = GetOrCreateProcess(configurationId, $"ANRO {quotedCompactName}", 0, "Exportar Excel", "BtnExcel2", CLS_ButtonInfo.eSectionProgramName.Consoft_subSet, CLS_ButtonInfo.eType.Parameter, exeAssemblyName);
-                _ = GetOrCreateProcess(configurationId, "VERXML &UUID", 1, "Ver XML", "BtnVerXML2", CLS_ButtonInfo.eSectionProgramName.Consoft_subSet, CLS_ButtonInfo.eType.Form, winFormAssemblyName);
+                _ = GetOrCreateProcess(configurationId, $"ANRO {quotedCompactName}", 0, "Exportar Excel", "BtnExcel2", CLS_ButtonInfo.eSectionProgramName.Subsets, CLS_ButtonInfo.eType.Parameter, exeAssemblyName);
+                _ = GetOrCreateProcess(configurationId, "VERXML &UUID", 1, "Ver XML", "BtnVerXML2", CLS_ButtonInfo.eSectionProgramName.Subsets, CLS_ButtonInfo.eType.Form, winFormAssemblyName);
 
                 return configurationId;
             }

@@ -772,7 +772,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         Prompt = "Ver Comprobantes " + sateliteCodeName.ToUpperInvariant(),
                         Description = "Visualiza los comprobantes que componen el módulo",
                         ProcessType = CLS_ButtonInfo.eType.Minetra,
-                        MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Dashboard,
+                        MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.DASHBOARD,
                         OptionTypeId = helpId.ToString(),
                         MinetraParameters = "FILTER_RESP01=&TIPO;FILTER_RESP02=&ORIGEN;FILTER_RESP03=&ANIO;FILTER_RESP04=&MESFACTSORT;FILTER_RESP05=" + sateliteCodeName,
                         Order = position,
@@ -937,7 +937,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // Every execution gets user and password tokens in front of its own parameters, so
                 // "VERXML &UUID" becomes "&USR &PASS VERXML &UUID".
                 info.ExeParameters = $"&USR &PASS {dataInfo.ExeParameters}";
-                info.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Dashboard;
+                info.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.DASHBOARD;
                 info.Enabled = true;
 
                 string relativePath = GetResourceIcon_Path(iconName, info.IconPath);

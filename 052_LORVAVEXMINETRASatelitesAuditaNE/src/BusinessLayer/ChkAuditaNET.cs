@@ -1901,7 +1901,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 subsetCFDIComp.DisplayExcelButton = true;
                 subsetCFDIComp.DisplayPreviewButton = true;
                 subsetCFDIComp.SourceId = reportId;
-                subsetCFDIComp.SourceType = CLS_SubsetInfo.eSubSetSourceType.REPORT;
+                subsetCFDIComp.SourceType = CLS_SubsetInfo.eSubSetSourceType.Report;
                 subsetCFDIComp.Title = "PROVEEDORES FALTANTES";
 
                 IdSubconjunto = subsetBAL.Save(subsetCFDIComp);
@@ -2007,7 +2007,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
 
             //Creamos el boton para ejecutar nuestro procedimiento para la actualizacion del book eSupplier
-            var programName = CLS_ButtonInfo.eProgramName.SUBSET.ToString();
+            var programName = CLS_ButtonInfo.eProgramName.SubSet.ToString();
             var programSectionName = CLS_ButtonInfo.eSectionProgramName.BOTON.ToString();
             var prompt = "Actualizar Proveedores";
 
@@ -2026,7 +2026,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 buttonInfo.Prompt = prompt;
                 buttonInfo.Description = "Proceso para sincronizar los proveedores de gMaestraSAT con el Book eSupplier";
                 buttonInfo.ProcessType = CLS_ButtonInfo.eType.PROCEDIMIENTO;
-                buttonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.INTEGRADOR;
+                buttonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Integrador;
                 buttonInfo.UpdateAfterExecution = true;
                 buttonInfo.Enabled = true;
                 // The button runs the procedure by its Id, stored as a string, and is tied to the

@@ -16,6 +16,7 @@ Public Class CLS_MenuInfo
         Public Const OptionDescription As String = "Descri00"
         Public Const IsActive As String = "Activa00"
         Public Const ProgramCode As String = "ProgramCode00"
+        Public Const UniqueName As String = "UniqueName00"
     End Class
 
     Public Property Id As Integer
@@ -29,5 +30,7 @@ Public Class CLS_MenuInfo
 
     Public Property SystemId As Integer
     Public Property ProgramCode As String
+    ''' <summary>The name by which a program that installs its menu finds the item again.</summary>
+    Public Property UniqueName As String = String.Empty
 End Class
 End Namespace

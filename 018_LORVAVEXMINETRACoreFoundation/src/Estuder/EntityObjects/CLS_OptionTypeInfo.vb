@@ -41,6 +41,14 @@ Public Class CLS_OptionTypeInfo
         ReporteLibreria = Reporte
         ''' <summary>A dashboard, as AuditaNET's option runner names it.</summary>
         DASHBOARD = Dash
+        About
+        FilteredReport
+        Print
+        Reports
+        ''' <summary>AuditaNET's names of a subset and a menu option.</summary>
+        Subset = Subconjunto
+        [Option] = MenuOption
+        OPCION = MenuOption
     End Enum
 
 

@@ -31,6 +31,7 @@ Namespace eBook.EntityObjects.InternalBooks
             DocumentBooks
             Polizas
             SubSet
+            DASH_NUEVO
         End Enum
 
         ''' <summary>
@@ -56,6 +57,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Screen
             SubLibro
             Subsets
+            BOTON
+            BUTTON
         End Enum
 
         ''' <summary>
@@ -81,6 +84,18 @@ Namespace eBook.EntityObjects.InternalBooks
             Reporte
             ''' <summary>A report of the books, as Guardata names it.</summary>
             ReportGenerator = Reporte
+            Action
+            DLLExecute
+            Form
+            Invoke
+            Parameter
+            Process
+            SATELITE
+            SQLStatement
+            ''' <summary>AuditaNET's names of the program, element and procedure kinds.</summary>
+            MinetraExe = Exe
+            MinetraOption = ElementoDeMinetra
+            PROCEDIMIENTO = StoredProcedure
         End Enum
 
 
@@ -207,6 +222,10 @@ Namespace eBook.EntityObjects.InternalBooks
         <Category("Datos")>
         <DisplayName("Código del Botón")>
         Public Property Code As String = String.Empty
+
+        <Category("Datos")>
+        <DisplayName("Grupo del Botón")>
+        Public Property GroupKey As String = String.Empty
 
         <Category("Datos")>
         <Description("Indica el...")>

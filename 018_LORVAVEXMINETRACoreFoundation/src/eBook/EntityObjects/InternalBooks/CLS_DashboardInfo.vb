@@ -38,6 +38,9 @@ Public Class CLS_DashboardInfo
         Datos = DashboardsDeLosModulos
         ''' <summary>A dashboard whose layout is an XML document.</summary>
         XML = 3
+        ''' <summary>AuditaNET's name of a dashboard whose layout it ships as XML.</summary>
+        External = XML
+        Generico
     End Enum
 
 End Class

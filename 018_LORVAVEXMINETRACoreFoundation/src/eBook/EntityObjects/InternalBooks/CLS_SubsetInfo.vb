@@ -21,6 +21,7 @@ Namespace eBook.EntityObjects.InternalBooks
             View = 8
             ''' <summary>A subset over a book's template view (its header fields as columns).</summary>
             BookTemplateView = 9
+            Query
         End Enum
 
         ''' <summary>Whether a file is generated from the subset.</summary>
