@@ -44,7 +44,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 mReportInfo = new EO.CLS_ReportInfo();
             }
 
-            CLS_EmployeeSAT_DAL dal = new CLS_EmployeeSAT_DAL();
+            CLS_Trabajadores_DAL dal = new CLS_Trabajadores_DAL();
 
             mReportInfo.Name = "GetNominaXTrabajador";
             mReportInfo.Description = "Reporte que obtiene la nómina del trabajador.";
@@ -347,53 +347,53 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
         public DataTable GetEmployees()
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
-            return _EmployeeSAT_DAL.GetEmployees();
+            var _EmployeeSAT_DAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL();
+            return _EmployeeSAT_DAL.GetEmployeedAll();
         }
 
         public DataTable GetEmployeesAll()
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
-            return _EmployeeSAT_DAL.GetEmployeesAll();
+            var _EmployeeSAT_DAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL();
+            return _EmployeeSAT_DAL.GetEmployeedAll();
         }
         public DataTable GetCountEmployees()
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL();
             return _EmployeeSAT_DAL.GetCountEmployees();
         }
 
         public DataTable GetCatalogos()
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL();
             return _EmployeeSAT_DAL.GetCatalogos();
         }
         public DataTable GetTopEmployeesAll(Int32 Registros)
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL();
             return _EmployeeSAT_DAL.GetTopEmployeesAll(Registros);
         }
 
         public Int32 MarcaEmployeeZalbeno(string CveTrabajador)
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL();
             _EmployeeSAT_DAL.MarcaEmployeeZalbeno(CveTrabajador);
             return 0;
         }
         public Int32 ImportaClaveEmpresa(DataRow row)
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new FDAL.CLS_ExportarZalbeno_DAL();
             _EmployeeSAT_DAL.ImportaClaveEmpresa(row);
             return 0;
         }
         public Int32 ImportaClaveSucursal(DataRow row)
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new FDAL.CLS_ExportarZalbeno_DAL();
             _EmployeeSAT_DAL.ImportaClaveSucursal(row);
             return 0;
         }
         public Int32 ImportaClaveDeptoPuesto(DataRow row)
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new FDAL.CLS_ExportarZalbeno_DAL();
             _EmployeeSAT_DAL.ImportaClaveDeptoPuesto(row);
             return 0;
         }
@@ -401,7 +401,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
         public DataTable GetRFCsFromBooks(bool GetClients, bool GetSuppliers,bool GetEmployees)
         {
-            CLS_EmployeeSAT_DAL _EmployeeSAT_DAL = new CLS_EmployeeSAT_DAL();
+            var _EmployeeSAT_DAL = new CLS_Trabajadores_DAL();
             return _EmployeeSAT_DAL.GetRFCsFromBooks( GetClients,  GetSuppliers,  GetEmployees);
         }
     }

@@ -88,5 +88,24 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             }
             return sqlstr;
         }
+
+        /// <summary>
+        /// The distinct RFCs of the chosen catalogue books (clients, suppliers, employees), in one
+        /// RFC column; a book that has no table yet adds none.
+        /// </summary>
+        public System.Data.DataTable GetRFCsFromBooks(bool GetClients, bool GetSuppliers, bool GetEmployees)
+        {
+            CLS_MAESTRA MaestraDAL = new CLS_MAESTRA();
+            var selects = new System.Collections.Generic.List<string>();
+            foreach (var book in new[] { (GetClients, CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client.BookName),
+                                         (GetSuppliers, CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL.BookName),
+                                         (GetEmployees, CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_EmployeeBAL.BookName) })
+            {
+                string table = book.Item1 ? MaestraDAL.GetHeaderTableName(book.Item2) : string.Empty;
+                if (!string.IsNullOrEmpty(table)) selects.Add(string.Format("SELECT RFC FROM {0} WHERE ISNULL(RFC,'') <> ''", table));
+            }
+            if (selects.Count == 0) return new System.Data.DataTable();
+            return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(string.Join(" UNION ", selects) + " ORDER BY RFC", MaestraDAL.ConnectionString);
+        }
     }
 }

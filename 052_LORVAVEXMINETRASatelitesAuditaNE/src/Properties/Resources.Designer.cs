@@ -89,6 +89,66 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
             }
         }
 
+        internal static string Dash_EmpresaVsSATAnual {
+            get {
+                return ResourceManager.GetString("Dash_EmpresaVsSATAnual", resourceCulture);
+            }
+        }
+        
+        internal static string Dash_MetadatosVSCFDI {
+            get {
+                return ResourceManager.GetString("Dash_MetadatosVSCFDI", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_AN_CFDI_Parcialidades {
+            get {
+                return ResourceManager.GetString("Dashboard_AN_CFDI_Parcialidades", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_AN_Clave_Producto_Servicio {
+            get {
+                return ResourceManager.GetString("Dashboard_AN_Clave_Producto_Servicio", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_AN_Uso_CFDI_General {
+            get {
+                return ResourceManager.GetString("Dashboard_AN_Uso_CFDI_General", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_AN_Uso_CFDI_Incidencias {
+            get {
+                return ResourceManager.GetString("Dashboard_AN_Uso_CFDI_Incidencias", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_ClaveProdServ_ComprasVentas {
+            get {
+                return ResourceManager.GetString("Dashboard_ClaveProdServ_ComprasVentas", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_ClaveProdServ_ComprasVentas_80_20 {
+            get {
+                return ResourceManager.GetString("Dashboard_ClaveProdServ_ComprasVentas_80_20", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_ERPvsAuditaNET {
+            get {
+                return ResourceManager.GetString("Dashboard_ERPvsAuditaNET", resourceCulture);
+            }
+        }
+        
+        internal static string Dashboard_Visor_Versus_Metadatos {
+            get {
+                return ResourceManager.GetString("Dashboard_Visor_Versus_Metadatos", resourceCulture);
+            }
+        }
+        
         internal static string EventRegisterName {
             get {
                 return ResourceManager.GetString("EventRegisterName", resourceCulture);
