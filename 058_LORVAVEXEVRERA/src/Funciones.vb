@@ -198,7 +198,7 @@ Public NotInheritable Class Funciones
         CutInHalf
     End Enum
 
-    Public Shared Function StringLimit(ByVal String_ As String, ByVal MaxLength_ As Integer, ByVal ExtraString_ As String) As String
+    Public Shared Function StringLimit(ByVal String_ As String, ByVal MaxLength_ As Integer, Optional ByVal ExtraString_ As String = Nothing) As String
         Return StringLimit(
             String_:=String_,
             MaxLength_:=MaxLength_,

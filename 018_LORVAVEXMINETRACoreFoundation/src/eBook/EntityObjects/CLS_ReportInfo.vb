@@ -50,6 +50,10 @@ Public Class CLS_ReportInfo
         Standard
         Table
         Facturacion
+        CUSTOMSQL
+        DIRECTASP
+        NoConsolidado
+        TSQL
         ''' <summary>Guardata's names: a report laid out by a Crystal Reports file kept with it; the script,
         ''' stored-procedure, CTE and horizontal (pivoted) reports; a report without a kind of its own is a user's.</summary>
         Crystal

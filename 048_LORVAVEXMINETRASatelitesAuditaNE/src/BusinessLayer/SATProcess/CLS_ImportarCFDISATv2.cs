@@ -208,7 +208,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                 var DirIssued = new DirectoryInfo(FolderIssued); //Carpeta emitidos
                 var DirReceived = new DirectoryInfo(FolderReceived); // carpeta Recibidos
-                var Dir = CFDIType == CLS_SATProcess.CFDIType.Issued ? DirIssued : DirReceived;
+                var Dir = CFDIType == CLS_SATProcess.CFDIType.Invoice ? DirIssued : DirReceived;
                 // Takes the first status row of the session. If the session has no row, Rows[0]
                 // throws and the catch records the message.
                 var DtSessionInfo = eProcessDAL.CargarStatusProcesos(SesionId).Rows[0]; // Tabla con registro para cada tipo

@@ -90,7 +90,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                 DirectoryInfo dirFacturasRecibidas = new DirectoryInfo(FacturasRecibidasDir);
 
                 // Only the folder matching the requested CFDI type is read in this run.
-                DirectoryInfo ImportDir = CFDIType == CLS_SATProcess.CFDIType.Emitted ? dirFacturasEmitidas : dirFacturasRecibidas;
+                DirectoryInfo ImportDir = CFDIType == CLS_SATProcess.CFDIType.Invoice ? dirFacturasEmitidas : dirFacturasRecibidas;
 
                 DataTable dtMaestraSchema = BALSAT.GetTableSchema("gMaestraSat", "1");
                 DataTable dtComprobanteSchema = BALSAT.GetTableSchema("gComprobanteSATENC", "1");
@@ -1047,7 +1047,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                         CLS_SATProcess.CurrentSettings = new CLS_SATProcess_Info();
                         CLS_SATProcess.CurrentSettings.Id = SesionId;
 
-                        if (CFDIType == CLS_SATProcess.CFDIType.Emitted)
+                        if (CFDIType == CLS_SATProcess.CFDIType.Invoice)
                             CLS_SATProcess.LaunchImport();
 
                         if (CFDIType == CLS_SATProcess.CFDIType.Received)

@@ -75,7 +75,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 DirectoryInfo diFacturasEmitidas = new DirectoryInfo(FacturasEmitidasDir);
                 DirectoryInfo diFacturasRecibidas = new DirectoryInfo(FacturasRecibidasDir);
 
-                DirectoryInfo fileDir = CFDIType == CLS_SATProcess.CFDIType.Issued ? diFacturasEmitidas : diFacturasRecibidas;
+                DirectoryInfo fileDir = CFDIType == CLS_SATProcess.CFDIType.Invoice ? diFacturasEmitidas : diFacturasRecibidas;
 
                 // The status row is loaded once for the import flags and KeepFiles. Only the
                 // finish flags are re-read per batch.
@@ -655,7 +655,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         // set before either Launch call.
                         CLS_SATProcess.CurrentSettings = new CLS_SATProcess_Info();
                         CLS_SATProcess.CurrentSettings.Id = SesionId;
-                        if (CFDIType == CLS_SATProcess.CFDIType.Issued)
+                        if (CFDIType == CLS_SATProcess.CFDIType.Invoice)
                         {
                             CLS_SATProcess.LaunchImport();
                         }
