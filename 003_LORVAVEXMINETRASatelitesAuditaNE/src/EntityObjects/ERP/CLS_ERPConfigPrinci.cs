@@ -133,5 +133,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ERP
         public double SaldoFactura { get; set; }
         public string Departamento { get; set; }
         public string ReferenciaERP { get; set; }
+        public bool HasError { get; set; }
+        public string MetodoPago { get; set; }
+        public string Comentarios { get; set; }
+        public string ObjetoImpDR { get; set; }
     }
 }
