@@ -272,7 +272,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 						if (SATWSSolicitudInfo.CodEstatus == "5000")
 						{
 							SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
-							this.controlsolicitudesInfo.idsolicitud = SATWSSolicitudInfo.IdSolicitud;
+							this.controlsolicitudesInfo.Idsolicitud = SATWSSolicitudInfo.IdSolicitud;
 							this.Log("Guardando solicitud localmente...");
 							// Local save, control record and daily-summary update happen before
 							// the central save, so a central failure leaves the local rows in
@@ -470,7 +470,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         if (SATWSSolicitudInfodivida.CodEstatus == "5000")
                         {
                             SATWSSolicitudInfodivida.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
-                            this.controlsolicitudesInfo.idsolicitud = SATWSSolicitudInfodivida.IdSolicitud;
+                            this.controlsolicitudesInfo.Idsolicitud = SATWSSolicitudInfodivida.IdSolicitud;
                             this.Log("Guardando solicitud localmente...");
                             SATWSSolicitudInfodivida.Id = SolicitudBAL.Save(SATWSSolicitudInfodivida);
                             this.controlsolicitudesInfo.Id = this.controlsolicitudesBAL.Save(this.controlsolicitudesInfo);
