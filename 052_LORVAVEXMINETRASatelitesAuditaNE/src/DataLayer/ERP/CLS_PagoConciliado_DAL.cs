@@ -2101,7 +2101,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 CLS_gMaestraSAT_BAL gMSAT = new CLS_gMaestraSAT_BAL();
                 System.Data.DataTable dtheader = gMSAT.GetTableSchema(BookName, "1");
                 System.Data.DataTable dtdetails = gMSAT.GetTableSchema(BookName, "2");
-                CLS_Book MensajesBook = new CLS_Book();
+                var MensajesBook = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
                 CLS_BookInfo ResultsBook = MensajesBook.GetBook(BookName);
 
                 int inserts = 0;

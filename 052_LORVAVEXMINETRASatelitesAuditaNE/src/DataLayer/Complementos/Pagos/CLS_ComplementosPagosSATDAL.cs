@@ -763,7 +763,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
             try
             {
                 string BookName = "ComplementosPagosRetencionSAT";
-                CLS_Book bookBAL = new CLS_Book();
+                var bookBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
                 CLS_BookInfo infoLibro = bookBAL.GetBook(BookName);
                 if (infoLibro != null)
                 {
