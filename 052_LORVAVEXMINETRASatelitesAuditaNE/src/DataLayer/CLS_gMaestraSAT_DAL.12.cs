@@ -33,6 +33,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
 
         CLS_GeneralConfig_BAL generalConfigBAL = new CLS_GeneralConfig_BAL();
+        CLS_GeneralConfig_Info generalConfig;
         string HeaderTableName = string.Empty;
         CLS_gMaestraSATFieldNames fieldname = new CLS_gMaestraSATFieldNames();
 
