@@ -30,6 +30,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69
             public const string FechaDOFDesvirtuaron = "FechaDOFDesvirtuaron";
             public const string FechaSATDefinitivo = "FechaSATDefinitivo";
             public const string FechaDOFDefinitivo = "FechaDOFDefinitivo";
+            public const string FechaListaSAT = "FechaListaSAT";
+            public const string FechaActualizacionLista = "FechaActualizacionLista";
+            public const string FechaValidacionRFC = "FechaValidacionRFC";
             public const string EstatusInvestigacion = "EstatusInvestigacion";
             public const string Origen = "Origen";
 
@@ -53,6 +56,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69
         public DateTime FechaDOFDesvirtuaron { get; set; }
         public DateTime FechaSATDefinitivo { get; set; }
         public DateTime FechaDOFDefinitivo { get; set; }
+        public DateTime FechaListaSAT { get; set; }
+        public DateTime FechaActualizacionLista { get; set; }
+        public DateTime FechaValidacionRFC { get; set; }
         public string EstatusInvestigacion { get; set; }
         public string Origen { get; set; }
 

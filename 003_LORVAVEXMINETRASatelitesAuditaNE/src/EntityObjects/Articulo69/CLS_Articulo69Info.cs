@@ -29,6 +29,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69
             public const string Persona = "Persona";
             public const string FechaInicial = "FechaInicial";
             public const string FechaPublicacion = "FechaPublicacion";
+            public const string FechaListaSAT = "FechaListaSAT";
+            public const string FechaActualizacionLista = "FechaActualizacionLista";
+            public const string FechaValidacionRFC = "FechaValidacionRFC";
             public const string EstatusInvestigacion = "EstatusInvestigacion";
             public const string Origen = "Origen";
         }
@@ -44,6 +47,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69
         /// </summary>
         public DateTime FechaInicial { get; set; }
         public DateTime FechaPublicacion { get; set; }
+        public DateTime FechaListaSAT { get; set; }
+        public DateTime FechaActualizacionLista { get; set; }
+        public DateTime FechaValidacionRFC { get; set; }
         public string EstatusInvestigacion { get; set; }
         public string Origen { get; set; }
 
