@@ -203,7 +203,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_ResultSATProcess_BAL ResultSATProcessBAL = new CLS_ResultSATProcess_BAL();
             lstBookstruct.Add(ResultSATProcessBAL.GetBookStructure(m_AssemblyName));
 
-            Guardata.Core.BusinessLayer.CLS_QRCodeBAL QRBAL = new Guardata.Core.BusinessLayer.CLS_QRCodeBAL();
+            Facturak.BusinessLayer.CLS_QRCodeBAL QRBAL = new Facturak.BusinessLayer.CLS_QRCodeBAL();
             lstBookstruct.Add(QRBAL.GetBookStructure(m_AssemblyName));
 
             CLS_ComercioExteriorSAT_BAL comercioExteriorBll = new CLS_ComercioExteriorSAT_BAL();
@@ -396,7 +396,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     // primero actualizaimos la estructura Core, bookstruct.
                     intReg = base.ExecuteAssemblyBookStructure();
 
-                    Guardata.Core.BusinessLayer.CLS_QRCodeBAL.AlterTableFieldQRCode();
+                    Facturak.BusinessLayer.CLS_QRCodeBAL.AlterTableFieldQRCode();
 
                     // Default rows are written only after the structures exist. Later steps such
                     // as the report help lookup and the subsets read these origin and type rows.
