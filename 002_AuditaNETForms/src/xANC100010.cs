@@ -874,7 +874,7 @@ namespace AuditaNET.Forms
                                 bitacoraData = new CLS_BitacoraInfo();
                                 bitacoraData = BitacoraBal.GetEntityObjects(num);
 
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante cmp = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(fi.FullName);                                
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante cmp = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(fi.FullName);                                
 
                                 if (invoiceData == null)
                                 {

@@ -62,7 +62,6 @@ using DevExpress.XtraSpreadsheet.Import.OpenXml;
 using System.Linq;
 using DevExpress.XtraExport.Implementation;
 using System.Web;
-using GeneralSettings = LORVAVEX.MINETRA.Satelites.Guardata.Core.Tools.GeneralSettings;
 using System.Net.NetworkInformation;
 using DevExpress.Map.Native;
 using DevExpress.Skins;

@@ -25,10 +25,6 @@ using LORVAVEX.MINETRA.WinForms.Common;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
 
-using CLS_AgrupacionesInfo = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_AgrupacionesInfo;
-using CLS_gMaestraInfo = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo;
-using CLS_BitacoraBAL = LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_BitacoraBAL;
-
 namespace AuditaNET.Forms
 {
     public partial class xANC110012_AltoVolumen : eBookGeneralRibbonForm

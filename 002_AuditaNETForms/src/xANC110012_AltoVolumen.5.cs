@@ -83,16 +83,16 @@ namespace AuditaNET.Forms {
                                 // If a selected row is not a CLS_gMaestraInfo, the cast yields
                                 // null and the next line throws. That ends the whole loop through
                                 // the outer catch.
-                                var resultado = TempGridCheckMarkSelection.GetSelectedRow(i) as LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo;
+                                var resultado = TempGridCheckMarkSelection.GetSelectedRow(i) as LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo;
                                 // The file name comes from the configured OutputNameFormat. Two
                                 // rows that produce the same name overwrite each other in the
                                 // chosen folder.
                                 string RemName = String.Format("{0}.PDF", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(resultado, CurrentSettings.OutputNameFormat));
                                 string filehandle = System.IO.Path.Combine(path, RemName);
 
-                                var qRCodeBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL();
+                                var qRCodeBAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL();
 
-                                var tmpCFD = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo();
+                                var tmpCFD = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo();
 
                                 tmpCFD = CurrentSettings.ComprobanteBAL.GetEntityObject(resultado.ID);
 
@@ -118,7 +118,7 @@ namespace AuditaNET.Forms {
                                     if (file != null && file.Id > 0) {
 
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filehandle, file.FileData);
-                                        LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", resultado.Serie, resultado.Folio), "", 0, "Descarga OK", resultado.TipoComprobante, "");
+                                        LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", resultado.Serie, resultado.Folio), "", 0, "Descarga OK", resultado.TipoComprobante, "");
                                     }
                                 }
                                 else {
@@ -208,7 +208,7 @@ namespace AuditaNET.Forms {
                         if (!String.IsNullOrEmpty(path)) {
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++) {
 
-                                var resultado = TempGridCheckMarkSelection.GetSelectedRow(i) as LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo;
+                                var resultado = TempGridCheckMarkSelection.GetSelectedRow(i) as LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo;
 
                                 // Rows that do not cast to CLS_gMaestraInfo are skipped silently.
                                 if (resultado != null) {
@@ -315,7 +315,7 @@ namespace AuditaNET.Forms {
             // the tax code matched against the IMP column.
             if (columnasNuevas.Contains(e.Column.FieldName)) {
                 if (e.IsGetData) {
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo row = (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo)e.Row;
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo row = (LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo)e.Row;
                     if (row != null) {
                         if (dtFacturasImpuestos != null && dtFacturasImpuestos.Rows.Count > 0) {
                             // The filter compares ID and IMP. A field name containing a single

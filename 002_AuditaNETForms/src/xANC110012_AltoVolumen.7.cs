@@ -25,13 +25,13 @@ namespace AuditaNET.Forms
         public struct GeneralSettings
         {
             // INICIO Parámetro para acceso a campos de control.
-            public LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposComprobantesBAL   GruposBAL;
-            public LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposNombresBAL        GruposNombresBAL;
+            public LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposComprobantesBAL   GruposBAL;
+            public LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposNombresBAL        GruposNombresBAL;
             public LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL             m_gMaestraBAL;                 // Maestro de Comprobantes.
-            public LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_AgrupacionesBAL         AgrupacionesBAL;
+            public LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL         AgrupacionesBAL;
             public LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gComprobanteBAL         ComprobanteBAL;
-            public LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL               ReciboBAL;
-            public LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames FieldsMaestra;
+            public LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL               ReciboBAL;
+            public LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames FieldsMaestra;
             public string       OutputNameFormat;
             public string       ReportNamegComprobante;
             public string       ReportNamegRecibos   ;

@@ -245,12 +245,12 @@ namespace AuditaNET.Forms
                     ShowTaxesDetail = _IConfig.MostrarImpuestosDet,
                     ShowTaxesSum = _IConfig.MostrarImpuestosSum,
                     FieldsMaestra = new CLS_gMaestraInfo.FieldNames(),
-                    GruposBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposComprobantesBAL(),
-                    GruposNombresBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposNombresBAL(),
+                    GruposBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposComprobantesBAL(),
+                    GruposNombresBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposNombresBAL(),
                     m_gMaestraBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL(),
-                    AgrupacionesBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_AgrupacionesBAL(),
+                    AgrupacionesBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL(),
                     ComprobanteBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gComprobanteBAL(),
-                    ReciboBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL(),
+                    ReciboBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL(),
                     TipoMigracion = _IConfig.TipoMigracion
                 };
                 // A null result from GetEntityObjects becomes an empty list, so later code can

@@ -16,7 +16,6 @@ using DevExpress.XtraPrinting;
 using System.Diagnostics;
 using DevExpress.XtraGrid.Views.Grid;
 using LORVAVEX.EVRERA.BackgroundTask;
-using AuditaNETCore;
 using DevExpress.Spreadsheet;
 using DevExpress.Spreadsheet.Functions;
 using DevExpress.Export.Implementation;

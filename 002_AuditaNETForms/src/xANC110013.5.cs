@@ -187,7 +187,7 @@ namespace AuditaNET.Forms
             if (!columnasNuevas.Contains(e.Column.FieldName) || !e.IsGetData) return;
 
             // The current row
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo row = (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo)e.Row;
+            LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo row = (LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo)e.Row;
 
             // Checks if the instance is not null
             if (row == null || dtFacturasImpuestos == null || dtFacturasImpuestos.Rows.Count <= 0) return;

@@ -22,10 +22,10 @@ namespace AuditaNET.Forms
     public partial class xANC110013 : LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
     {
         #region MEMBERS
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo> m_gMaestraList;
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo> m_gMaestraVigeList;
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo> m_gMaestraCancList;
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_AgrupacionesInfo> AgrupacionesList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo> m_gMaestraList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo> m_gMaestraVigeList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo> m_gMaestraCancList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_AgrupacionesInfo> AgrupacionesList;
         private List<string> columnasNuevas = new List<string>();
         private LORVAVEX.MINETRA.WinForms.Common.GridCheckBoxRowSelector TempGridCheckMarkSelection;
         private DataTable dtFacturasImpuestos;
@@ -194,13 +194,13 @@ namespace AuditaNET.Forms
                     , ShowTaxes = guardataGeneralConfig.MostrarImpuestos
                     , ShowTaxesDetail = guardataGeneralConfig.MostrarImpuestosDet
                     , ShowTaxesSum = guardataGeneralConfig.MostrarImpuestosSum
-                    , FieldsMaestra = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames()
-                    , GruposBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposComprobantesBAL()
-                    , GruposNombresBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposNombresBAL()
+                    , FieldsMaestra = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames()
+                    , GruposBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposComprobantesBAL()
+                    , GruposNombresBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposNombresBAL()
                     , m_gMaestraBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL()
-                    , AgrupacionesBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_AgrupacionesBAL()
+                    , AgrupacionesBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL()
                     , ComprobanteBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gComprobanteBAL()
-                    , ReciboBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL()
+                    , ReciboBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL()
                     , TipoMigracion = guardataGeneralConfig.TipoMigracion
                 };
                 // A null grouping list is replaced with an empty one so that later lookups can

@@ -39,7 +39,7 @@ namespace AuditaNET.Forms
             public CLS_AgrupacionesBAL AgrupacionesBAL;
             public CLS_ComprobanteBAL ComprobanteBAL;
             public CLS_ReciboBAL ReciboBAL;
-            public LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames FieldsMaestra;
+            public LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames FieldsMaestra;
         }
 
         /// <summary>

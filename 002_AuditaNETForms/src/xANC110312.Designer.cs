@@ -38,7 +38,7 @@ namespace AuditaNET.Forms
                         {
                             for (int i = 0, loopTo = TempGridCheckMarkSelection.SelectedCount - 1; i <= loopTo; i++)
                             {
-                                var objGuardataInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo;
+                                var objGuardataInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo;
                                 if (objGuardataInfo != null)
                                 {
                                     try
@@ -137,7 +137,7 @@ namespace AuditaNET.Forms
         {
             if (columnasNuevas.Contains(e.Column.FieldName) && e.IsGetData)
             {
-                var objInfo = (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo)e.Row;
+                var objInfo = (LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo)e.Row;
                 if ((objInfo != null) && (dtFacturasImpuestos != null) && (dtFacturasImpuestos.Rows.Count > 0))
                 {
                     var resultados = dtFacturasImpuestos.Select(string.Format("ID={0} AND IMP='{1}'", objInfo.ID, e.Column.FieldName.Trim()));

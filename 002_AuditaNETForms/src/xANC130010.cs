@@ -390,7 +390,7 @@ namespace AuditaNET.Forms
                     obj.Save(this.generalConfig);
 
                     CLS_Bitacora bObj = new CLS_Bitacora();
-                    bObj.PushBitacora(GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.User, string.Format("Usuario: {0} modificó la configuración General de AuditaNet.", GLOBAL.gUsuario.Iniciales));
+                    bObj.PushBitacora(GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.User, string.Format("Usuario: {0} modificó la configuración General de AuditaNet.", GLOBAL.gUsuario.Iniciales));
 
 
                     MessageBox.Show("Configuración actualizada.", "", MessageBoxButtons.OK, MessageBoxIcon.Information);

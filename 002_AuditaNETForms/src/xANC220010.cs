@@ -10,7 +10,6 @@ using DevExpress.XtraGrid.Columns;
 using LORVAVEX.MINETRA.CoreFoundation.ABCP.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.ABCP.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Restricciones;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using DevExpress.XtraRichEdit.Fields;

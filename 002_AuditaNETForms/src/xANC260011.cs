@@ -66,10 +66,10 @@ namespace AuditaNET.Forms
         private string ReportNameRecibo = string.Empty;
         private string ReportNameGenericPayments = string.Empty;
 
-        private LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames FieldsMaestra;
-        private LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Pago.FieldNames FieldsPago;
-        private LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_DoctoRelacionado.FieldNames FieldsDocto;
-        private LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo.FieldNames FieldsComprobante;
+        private LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames FieldsMaestra;
+        private LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Pago.FieldNames FieldsPago;
+        private LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DoctoRelacionado.FieldNames FieldsDocto;
+        private LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames FieldsComprobante;
 
         private CLS_BackgroundCallBack CallBack;
         private CTRL_LoadingSplash LoadingSplash;
@@ -761,7 +761,7 @@ namespace AuditaNET.Forms
                         // before the report runs and deleted right after it.
                         myMaestraInfo = GetMaestraFromGrid(TempGridCheckMarkSelection.GetSelectedRow(0));
                         int myQRCodeTableId;
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo gComprobanteInfo;
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gComprobanteInfo;
                         if (CurrentSatellite == SatelliteType.AuditaNET)
                         {
                             // The QR table id is 99 for AuditaNET and 98 for Guardata. The insert
@@ -958,7 +958,7 @@ namespace AuditaNET.Forms
                                 //Creando los QRCodes
                                 CLS_QRCodeBAL myQrCodeBAL = new CLS_QRCodeBAL();
                                 int myQRCodeTableId;
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo gComprobanteInfo;
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gComprobanteInfo;
                                 if (CurrentSatellite == SatelliteType.AuditaNET)
                                 {
                                     myQRCodeTableId = 99;
@@ -1427,7 +1427,7 @@ namespace AuditaNET.Forms
         /// the first column of the bound table must be the ID. Every other field is fetched by
         /// filtering the table again on that ID.
         /// </summary>
-        private LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo GetMaestraFromGrid(Object RowObject)
+        private LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo GetMaestraFromGrid(Object RowObject)
         {
             try
             {

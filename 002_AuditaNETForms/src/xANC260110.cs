@@ -55,7 +55,7 @@ namespace AuditaNET.Forms
         #region Variables Globales
 
         private LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL m_gMaestraBAL;
-        private LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ComplementosPagosBAL PagosBAL;
+        private LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ComplementosPagosBAL PagosBAL;
         private GridCheckBoxRowSelector TempGridCheckMarkSelection;
         public int SesionId { get; set; }
         public Boolean ExisteConexion = false;
@@ -912,7 +912,7 @@ namespace AuditaNET.Forms
                     {
                         using (xANV100010 frm = new xANV100010())
                         {
-                            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo newmaestrainfo = GetMaestraFromGrid(TempGridCheckMarkSelection.GetSelectedRow(0));
+                            LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo newmaestrainfo = GetMaestraFromGrid(TempGridCheckMarkSelection.GetSelectedRow(0));
                             newmaestrainfo.XML = m_gMaestraBAL.GetXML(newmaestrainfo.ID);
 
                             // The compare with an empty string is case-insensitive, so

@@ -596,7 +596,7 @@ namespace AuditaNET.Forms
                                     if((FileAttachInfo != null )&& (FileAttachInfo.Id > 0))
                                     {
                                         CLS_FileAccess.WriteFile(FinalSavePath, FileAttachInfo.FileData);
-                                        LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.TipoComprobante, "");
+                                        LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.TipoComprobante, "");
                                     }
                                 }
                                 else

@@ -78,9 +78,9 @@ namespace AuditaNET.Forms
             switch (this.CurrentSatellite)
             {
                 case SatelliteType.Guardata:
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames current = new CLS_gMaestraInfo.FieldNames();
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Pago.FieldNames field = new CLS_Pago.FieldNames();
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_DoctoRelacionado.FieldNames docto = new CLS_DoctoRelacionado.FieldNames();
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames current = new CLS_gMaestraInfo.FieldNames();
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Pago.FieldNames field = new CLS_Pago.FieldNames();
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DoctoRelacionado.FieldNames docto = new CLS_DoctoRelacionado.FieldNames();
                     this.DtFacturas = objBAL.GetFacturasPagosGeneric(Convert.ToInt32(SatelliteType.Guardata), this.UUID, field, docto, current);
                     break;
 
@@ -319,7 +319,7 @@ namespace AuditaNET.Forms
                 string catalog = string.Empty;
                 CLS_gMaestraSAT_BAL catSATbal = new CLS_gMaestraSAT_BAL();
                 CLS_gMaestraBAL catGDbal = new CLS_gMaestraBAL();
-                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo objInfoGuardata;
+                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo objInfoGuardata;
                 int count = 0;
                 string[] listUUDI = null;
                 string reportRecibos = string.Empty;

@@ -371,7 +371,7 @@ namespace AuditaNET.Forms
                     {
                         // Always reads through the SAT business layer, because this path only
                         // serves documents found only at the authority.
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo myItem = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL().GetEntityObjects(Convert.ToInt32(row));
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo myItem = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL().GetEntityObjects(Convert.ToInt32(row));
 
                         string myFileName = string.Format("{0}.PDF", myItem.uuid);
 
@@ -381,7 +381,7 @@ namespace AuditaNET.Forms
                         Console.WriteLine(myFilePath);
 
                         CLS_QRCodeBAL QRCodeBal = new CLS_QRCodeBAL();
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo gComrobanteItem = new CLS_gComproanteSAT_BAL().GetEntityObject(myItem.ID);
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gComrobanteItem = new CLS_gComproanteSAT_BAL().GetEntityObject(myItem.ID);
                         if (gComrobanteItem != null){
                             // A QR record with key 99 exists only while this document is written
                             // and is removed after the stored file or the exported report is done.
@@ -474,7 +474,7 @@ namespace AuditaNET.Forms
 
                 if (!string.IsNullOrEmpty(tempFolder))
                 {
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo myItem = null;
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo myItem = null;
                     if (RFC.ToString() == "*****")
                     {
                         if (!sendMailAuto)
@@ -667,7 +667,7 @@ namespace AuditaNET.Forms
                             }
                         }
                         CLS_ReportBAL ReportBal = new CLS_ReportBAL();
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo myItem = null;
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo myItem = null;
 
                         CLS_ReportInfo rptItem = null;
                         DataRowView firstDataRowView = (DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0);
@@ -716,7 +716,7 @@ namespace AuditaNET.Forms
                         }
                         arrayIdgMaestra.Add(myGMaestraIds);
                         CLS_QRCodeBAL QRCodeBal = new CLS_QRCodeBAL();
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo gComrobanteItem = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo();
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gComrobanteItem = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo();
                         // The QR record is built for the first checked document only and removed
                         // once the report call returns.
                         gComrobanteItem = new CLS_gComproanteSAT_BAL().GetEntityObject(myItem.ID);
@@ -763,7 +763,7 @@ namespace AuditaNET.Forms
                 {
                     if (TempGridCheckMarkSelection.SelectedCount > 0)
                     {
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo myItem = null;
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo myItem = null;
                         DataRowView firstDataRowView = (DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0);
 
                         if (firstDataRowView["RFC"].ToString() != "*****")
@@ -859,7 +859,7 @@ namespace AuditaNET.Forms
                         {
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo myItem = null;
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo myItem = null;
                                 DataRowView tmpDataRowView = (DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i);
                                 if (tmpDataRowView["RFC"].ToString() != "*****")
                                 {
@@ -1015,7 +1015,7 @@ namespace AuditaNET.Forms
                                 }
 
                                 
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo myItem = null;
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo myItem = null;
                                 var gMaestraBAL = new CLS_gMaestraSAT_BAL();
                                 splashScreenManager1.SetWaitFormDescription(string.Format("{0} de {1}", i + 1,
                                     TempGridCheckMarkSelection.SelectedCount));
@@ -1028,7 +1028,7 @@ namespace AuditaNET.Forms
                                 string XMLFilePath = Path.Combine(myBrowser.SelectedPath, myFileName);
 
                                 CLS_QRCodeBAL QRCodeBal = new CLS_QRCodeBAL();
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo gComrobanteItem = new CLS_gComproanteSAT_BAL().GetEntityObject(myItem.ID);
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gComrobanteItem = new CLS_gComproanteSAT_BAL().GetEntityObject(myItem.ID);
                                 if (gComrobanteItem != null)
                                 {
                                     QRCodeBal.BuildAndInsertQRCode(99, myItem.ID, myItem.Total, myItem.TipoDeCambio,
@@ -1186,7 +1186,7 @@ namespace AuditaNET.Forms
                         int i = 0;
                         foreach (DataRow r in dtFect.Rows)
                         {
-                            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo myItem = null;
+                            LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo myItem = null;
                             myItem = new CLS_gMaestraSAT_BAL().GetEntityObjects(Convert.ToInt32(r["IdgMaestra"]));
                             splashScreenManager1.SetWaitFormCaption(string.Format("Descargando [{0} de {1}]", i + 1,dtFect.Rows.Count));
                             splashScreenManager1.SetWaitFormDescription(string.Format("[{0}]", myItem.uuid));

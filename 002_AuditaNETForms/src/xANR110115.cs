@@ -489,7 +489,7 @@ namespace AuditaNET.Forms
 
                         LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo Report = null;
 
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo gMaestraInfo = null;
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo gMaestraInfo = null;
                         // The first selected row decides where the data comes from. A non-empty
                         // ESTATUSSAT uses the SAT data classes and the SAT report names; otherwise
                         // the company ones are used. For both, a payroll origin picks the receipt
@@ -538,8 +538,8 @@ namespace AuditaNET.Forms
                             IdsGmaestra = string.IsNullOrEmpty(IdsGmaestra) ? row["IDGMAESTRA"].ToString() : string.Format("{0},{1}", IdsGmaestra, row["IDGMAESTRA"].ToString());
                         }
                         TempReportParameter.Add(IdsGmaestra);
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL bsQRCodes = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL();
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo gComprobanteInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo();
+                        LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL bsQRCodes = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL();
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gComprobanteInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo();
                         gComprobanteInfo = ((LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gComprobanteBAL)new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gComproanteSAT_BAL()).GetEntityObject(gMaestraInfo.ID);
                         // The QR code is built from the first row's document only, before the
                         // report runs. It is deleted right after PerformReport returns.
@@ -588,7 +588,7 @@ namespace AuditaNET.Forms
                 {
                     if (TempGridCheckMarkSelection.SelectedCount > 0)
                     {
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo gMaestraInfo = null;
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo gMaestraInfo = null;
                         DataRowView row_ = (DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0);
                         if (row_["RFCRECEPTOR"].ToString() != "*****")
                         {
@@ -695,7 +695,7 @@ namespace AuditaNET.Forms
 
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo gMaestraInfo = null;
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo gMaestraInfo = null;
                                 DataRowView row_ = (DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i);
                                 if (row_["RFCRECEPTOR"].ToString() != "*****")
                                 {

@@ -923,7 +923,7 @@ namespace AuditaNET.Forms
                         {
                             for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo _gMaestraInfo = null;
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo _gMaestraInfo = null;
                                 DataRowView dataRowView = (DataRowView)this.TempGridCheckMarkSelection.GetSelectedRow(i);
 
                                 if (dataRowView["RFC"].ToString() == "*****")

@@ -1,5 +1,4 @@
 using AuditaNET.Forms.Articulo69.Digitalizador;
-using AuditaNETCore;
 using DevExpress.Data;
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Columns;

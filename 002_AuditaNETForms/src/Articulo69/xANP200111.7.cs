@@ -22,7 +22,6 @@ using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.facturak.www;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using static LORVAVEX.EVRERA.GLOBAL;

@@ -493,7 +493,7 @@ namespace AuditaNET.Forms.Articulo69
                 string strReportCode = string.Empty;
 
                 CLS_ReportInfo report = null;
-                CLS_gMaestraInfo gMaestraInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo();
+                CLS_gMaestraInfo gMaestraInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo();
                 CLS_ReportBAL repModel = new CLS_ReportBAL();
 
                 report = repModel.GetReport("AuditaNet_AcuseVerificacionArt69_o_69B");

@@ -18,7 +18,6 @@ namespace AuditaNET.Forms.Dalnolio
     using System.Text.RegularExpressions;
     using System.Xml.Linq;
     using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;
-    using AuditaNETCore;
     using DevExpress.XtraGrid.Columns;
 
     public partial class xANC740010 : LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm

@@ -72,7 +72,7 @@ namespace AuditaNET.Forms.FenreVik
         /// <returns></returns>
         private DataTable LoadConf_FenreVik()
         {
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_Conf_Import_SPBAL VCLS_Conf_Import_SPBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_Conf_Import_SPBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Conf_Import_SPBAL VCLS_Conf_Import_SPBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Conf_Import_SPBAL();
             try
             {
                 // The flag is passed through, so the list returned depends on the mode this form
@@ -185,7 +185,7 @@ namespace AuditaNET.Forms.FenreVik
         //eliminar
         private void EliminarbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_Conf_Import_SPBAL VCLS_Conf_Import_SPBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_Conf_Import_SPBAL();
+            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Conf_Import_SPBAL VCLS_Conf_Import_SPBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Conf_Import_SPBAL();
             if (TempGridCheckMarkSelection.SelectedCount >= 1)
             {
                 if (MessageBox.Show("Desea eliminar las Conexiones Seleccionados?", "Información", MessageBoxButtons.YesNo) == DialogResult.Yes)
@@ -213,16 +213,16 @@ namespace AuditaNET.Forms.FenreVik
 
         private void ExportarbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Conf_Import_SPInfo> VListConfModulos = new List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Conf_Import_SPInfo>();
+            List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Conf_Import_SPInfo> VListConfModulos = new List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Conf_Import_SPInfo>();
 
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Conf_Import_SPInfo VCLS_Conf_Import_SPInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Conf_Import_SPInfo();
+            LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Conf_Import_SPInfo VCLS_Conf_Import_SPInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Conf_Import_SPInfo();
             if (TempGridCheckMarkSelection.SelectedCount >= 1)
             {
                 // Each checked row is copied into its own CLS_Conf_Import_SPInfo, so later changes
                 // to the grid or the selection do not reach the list that is passed on.
                 for (int i = 0; i <= TempGridCheckMarkSelection.SelectedCount - 1; i++)
                 {
-                    VCLS_Conf_Import_SPInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_Conf_Import_SPInfo();
+                    VCLS_Conf_Import_SPInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Conf_Import_SPInfo();
                     // An empty or non-numeric NUM_DOC throws FormatException here, and then no
                     // export window opens.
                     VCLS_Conf_Import_SPInfo.Id = Convert.ToInt32(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["NUM_DOC"].ToString());

@@ -90,7 +90,7 @@ namespace AuditaNET.Forms.FenreVik
                 Conf.LicenciaM = TextEditLicencia.Text;
                 Conf.Id_Proyecto = Convert.ToInt32(ProyectosLookUpEdit1.EditValue);
             }
-            new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_Conf_Import_SPBAL().Save(Conf);
+            new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Conf_Import_SPBAL().Save(Conf);
             MessageBox.Show("Datos Guardados", "Guardar", MessageBoxButtons.OK);
         }
     }

@@ -8,7 +8,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Pagos
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Paper;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.MINETRA.WinForms;
 using static LORVAVEX.EVRERA.GLOBAL;
 using System;
@@ -277,7 +277,7 @@ namespace AuditaNET.Forms.Paper
 								gMaestraInfo.XML = IoXML_BAL.ReadTextFile(XMLFile.FullName, null);
 								CLS_gComprobanteInfo comprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(null, gMaestraInfo, 0);
 								Comprobante myCFdi3_3 = new Comprobante();
-								LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante myCFdi = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+								LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante myCFdi = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
 								CLS_BitacoraInfo Bitacora = new CLS_BitacoraInfo();
 								// Files whose version is "3.3" go through the 3.3 reader, which
 								// also collects payment data. Every other version goes through the
@@ -326,7 +326,7 @@ namespace AuditaNET.Forms.Paper
 
 									try
 									{
-										myCFdi = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XMLFile.FullName);
+										myCFdi = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(XMLFile.FullName);
 										gMaestraInfo = IoXML_BAL.GetXMLInfo(gMaestraInfo, myCFdi, Bitacora);
 
 										comprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(comprobanteInfo, myCFdi, XMLFile.FullName);

@@ -7,7 +7,6 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
 using LORVAVEX.MINETRA.WinForms;
 
-using AuditaNETCore;
 
 namespace AuditaNET.Forms.Paper
 {

@@ -546,7 +546,7 @@ namespace AuditaNET.Forms.SATProcess
                 {
                     MessageToSplash("Vigentes-EnProceso...", string.Empty);
 
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ComprobanteBAL _CLS_ComprobanteBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ComprobanteBAL();
+                    LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL _CLS_ComprobanteBAL = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL();
                     List<string[]> UUIDsToChange = new List<string[]>();
                     int _i = 0;
                     foreach (DataRow row in CLS_SATProcess.CANCEnProceso.Rows)

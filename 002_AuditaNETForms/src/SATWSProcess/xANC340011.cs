@@ -555,7 +555,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         if (!SolicitudMetadataOk)
                         {
                             string Mensaje = string.Format("Ya se ha solicitado previamente esta descarga [ IdSolicitud = {0} ], no se pueden enviar nuevamente los mismos parámetros. {1}", IdSolicitud, Environment.NewLine);
-                            bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, Mensaje);
+                            bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, Mensaje);
                             // An empty status means the match came from the server without a
                             // StatusSAT value. In automatic mode no message box is shown, so an
                             // unattended run is never blocked.
@@ -606,7 +606,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             // it.
                             solicitudInfo.Id = solicitudBAL.Save(solicitudInfo);
 
-                            bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, string.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}", solicitudInfo.IdSolicitud, solicitudInfo.TipoSolicitud, solicitudInfo.EstatusAuditaNET));
+                            bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, string.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}", solicitudInfo.IdSolicitud, solicitudInfo.TipoSolicitud, solicitudInfo.EstatusAuditaNET));
 
                             new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(solicitudInfo);
 
@@ -616,13 +616,13 @@ namespace AuditaNET.Forms.SATWSProcess
                             if (SavedOnCentralDb <= 0)
                             {
                                 m_Result2 += string.Format("La información de la solicitud no se pudo guardar en el Servidor. Contacte soporte técnico para más información.{0}", Environment.NewLine);
-                                bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, m_Result2);
+                                bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, m_Result2);
                             }
                         }
                         else
                         {
                             m_Result2 += string.Format("Al no ser una solicitud aceptada, no se guardará el registro, ni continuará el proceso. Contacte soporte técnico para más información.{0}", Environment.NewLine);
-                            bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, m_Result2);
+                            bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, m_Result2);
                         }
 
                         CloseSplash();
@@ -714,7 +714,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         if (!SolicitudMetadataOk)
                         {
                             string Mensaje = string.Format("Ya se ha solicitado previamente esta descarga [IdSolicitud = {0}], no se pueden enviar nuevamente los mismos parámetros. {1}", IdSolicitud, Environment.NewLine);
-                            bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, Mensaje);
+                            bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, Mensaje);
                             CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", "Prueba", "", 0, Mensaje, solicitudInfo.TipoSolicitud.ToString(), "");
                             if (Estatus == "Aceptada" || Estatus == "")
                             {
@@ -768,7 +768,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             solicitudInfo.Id = solicitudBAL.Save(solicitudInfo);
 
 
-                            bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, string.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}", solicitudInfo.IdSolicitud, solicitudInfo.TipoSolicitud, solicitudInfo.EstatusAuditaNET));
+                            bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, string.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}", solicitudInfo.IdSolicitud, solicitudInfo.TipoSolicitud, solicitudInfo.EstatusAuditaNET));
 
                             new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(solicitudInfo);
 
@@ -778,13 +778,13 @@ namespace AuditaNET.Forms.SATWSProcess
                             if (SavedOnCentralDb <= 0)
                             {
                                 m_Result2 += string.Format("La información de la solicitud no se pudo guardar en el Servidor. Contacte soporte técnico para más información.{0}", Environment.NewLine);
-                                bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, m_Result2);
+                                bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, m_Result2);
                             }
                         }
                         else
                         {
                             m_Result2 += string.Format("Al no ser una solicitud aceptada, no se guardará el registro, ni continuará el proceso. Contacte soporte técnico para más información.{0}", Environment.NewLine);
-                            bitBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, m_Result2);
+                            bitBAL.PushBitacora(gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Error, m_Result2);
                         }
 
                         m_Mensaje += m_Result2;

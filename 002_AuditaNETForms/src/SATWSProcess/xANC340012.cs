@@ -609,7 +609,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             string Message = string.Format("Ya se ha solicitado previamente esta descarga [ IdSolicitud = {0} ], no se pueden enviar nuevamente los mismos parámetros. {1}", IdSolicitudSAT, Environment.NewLine);
                             BitLayer.PushBitacora(
                                 gUsuario.ID,
-                                CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                 Message);
 
                             // An empty status (a server match without a StatusSAT value) is
@@ -660,7 +660,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             SATWSSolicitudInfo.Id = SATWSSolicitudBAL.Save(SATWSSolicitudInfo);
                             BitLayer.PushBitacora(
                                 gUsuario.ID,
-                                CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                 string.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}", SATWSSolicitudInfo.IdSolicitud, SATWSSolicitudInfo.TipoSolicitud, SATWSSolicitudInfo.EstatusAuditaNET));
 
                             new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(SATWSSolicitudInfo);
@@ -673,7 +673,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 MessageTodoSAT += string.Format("La información de la solicitud no se pudo guardar en el Servidor. Contacte soporte técnico para más información.{0}", Environment.NewLine);
                                 BitLayer.PushBitacora(
                                     gUsuario.ID,
-                                    CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                    LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                     MessageTodoSAT);
                             }
                         }
@@ -682,7 +682,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             MessageTodoSAT += string.Format("Al no ser una solicitud aceptada, no se guardará el registro, ni continuará el proceso. Contacte soporte técnico para más información.{0}", Environment.NewLine);
                             BitLayer.PushBitacora(
                                 gUsuario.ID,
-                                CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                 MessageTodoSAT);
                         }
                         CloseSplash();
@@ -777,7 +777,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             string Message = string.Format("Ya se ha solicitado previamente esta descarga [IdSolicitud = {0}], no se pueden enviar nuevamente los mismos parámetros. {1}", IdSolicitudSAT, Environment.NewLine);
                             BitLayer.PushBitacora(
                                 gUsuario.ID,
-                                CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                 Message);
 
                             LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", "Prueba", "", 0, Message, Info.TipoSolicitud.ToString(), "");
@@ -839,7 +839,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             Info.Id = BLayer.Save(Info);
                             BitLayer.PushBitacora(
                                 gUsuario.ID,
-                                CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                 string.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}", Info.IdSolicitud, Info.TipoSolicitud, Info.EstatusAuditaNET));
 
                             new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(Info);
@@ -850,7 +850,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 MessageTodoSAT += string.Format("La información de la solicitud no se pudo guardar en el Servidor. Contacte soporte técnico para más información.{0}", Environment.NewLine);
                                 BitLayer.PushBitacora(
                                     gUsuario.ID,
-                                    CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                    LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                     MessageTodoSAT);
                             }
                         }
@@ -859,7 +859,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             MessageTodoSAT += string.Format("Al no ser una solicitud aceptada, no se guardará el registro, ni continuará el proceso. Contacte soporte técnico para más información.{0}", Environment.NewLine);
                             BitLayer.PushBitacora(
                                 gUsuario.ID,
-                                CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
+                                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ProcesoDescargaDeComprobantes,
                                 MessageTodoSAT);
                         }
 

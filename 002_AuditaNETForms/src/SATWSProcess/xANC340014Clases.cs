@@ -393,7 +393,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                             _solicitudInfo.Id = _solicitud_bal.Save(_solicitudInfo);
 
 
-                                            _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.Solicitud,
+                                            _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Solicitud,
                                                 String.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}",
                                                 _solicitudInfo.IdSolicitud, _solicitudInfo.TipoSolicitud, _solicitudInfo.EstatusAuditaNET));
 
@@ -406,7 +406,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                             {
                                                 IsCorrect = false;
                                                 _mensaje += String.Format("La información de la solicitud no se pudo guardar en el Servidor. Contacte soporte técnico para más información.{0}", Environment.NewLine);
-                                                _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.Solicitud, _mensaje);
+                                                _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Solicitud, _mensaje);
                                             }
                                             #endregion
 
@@ -415,7 +415,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                         {
                                             IsCorrect = false;
                                             _mensaje += String.Format("Al no ser una solicitud aceptada, no se guardará el registro, ni continuará el proceso. Contacte soporte técnico para más información.{0}", Environment.NewLine);
-                                            _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.Solicitud, _mensaje);
+                                            _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Solicitud, _mensaje);
                                         }
                                         #endregion
                                         CloseSplash();
@@ -535,7 +535,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                                 _solicitudInfo.Id = _solicitud_bal.Save(_solicitudInfo);
 
 
-                                                    _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.Solicitud,
+                                                    _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Solicitud,
                                                         String.Format("La solicitud {0} de Tipo {1} tiene el Estatus {2}",
                                                         _solicitudInfo.IdSolicitud, _solicitudInfo.TipoSolicitud, _solicitudInfo.EstatusAuditaNET));
 
@@ -548,7 +548,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                                 {
                                                     IsCorrect = false;
                                                     _mensaje += String.Format("La información de la solicitud no se pudo guardar en el Servidor. Contacte soporte técnico para más información.{0}", Environment.NewLine);
-                                                    _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.Solicitud, _mensaje);
+                                                    _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Solicitud, _mensaje);
                                                 }
                                                 #endregion
                                             }
@@ -559,7 +559,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                                     "Al no ser una solicitud aceptada, no se guardará el registro, " +
                                                     "ni continuará el proceso. Contacte soporte técnico para más " +
                                                     "información.{0}", Environment.NewLine);
-                                                _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, CLS_BitacoraInfo.eType.Solicitud, _mensaje);
+                                                _bitacoraBAL.PushBitacora(LORVAVEX.EVRERA.GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Solicitud, _mensaje);
                                             }
                                             #endregion
                                             CloseSplash();

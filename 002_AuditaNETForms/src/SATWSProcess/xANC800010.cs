@@ -12,7 +12,6 @@ using System.Text;
 using System.Windows.Forms;
 using Cn = LORVAVEX.EVRERA.Classes;
 using Cg = LORVAVEX.EVRERA.GLOBAL;
-using XS = LORVAVEX.MINETRA.WinForms.UserModeler;
 using LORVAVEX.EVRERA.Classes;
 using static LORVAVEX.EVRERA.GLOBAL;
 using System.Xml.Linq;

@@ -35,7 +35,6 @@ using DevExpress.XtraTreeList;
 using DevExpress.XtraGrid.Views.Layout;
 
 using BalSAT = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using DataSetSAT = LORVAVEX.MINETRA.Satelites.AuditaNET.Reportes.DataSet;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using DevExpress.XtraGrid.Views.Tile;

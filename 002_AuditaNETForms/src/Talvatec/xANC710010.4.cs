@@ -34,8 +34,6 @@ using LORVAVEX.MINETRA.WinForms.eBook;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
 using static LORVAVEX.EVRERA.GLOBAL;
-using Minetratools = LORVAVEX.MINETRA.CoreFoundation.eBook.Shared.CLS_Tools;
-using OracleConnectionStringBuilder = Oracle.ManagedDataAccess.Client.OracleConnectionStringBuilder;
 using IWorksheet = SpreadsheetGear.IWorksheet;
 namespace AuditaNET.Forms.Talvatec
 {

@@ -15,7 +15,6 @@ using System.IO;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.EntityObjects;
 using ConnectorSATCore;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69.Digitalizador;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Articulo69.Digitalizador;
 using System.Diagnostics;
 

@@ -15,10 +15,7 @@ using LORVAVEX.MINETRA.WinForms;
 using LORVAVEX.MINETRA.WinForms.Common;
 using static LORVAVEX.EVRERA.GLOBAL;
 using CLS_AdditionalComponentsBAL = LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_AdditionalComponentsBAL;
-using CLS_BitacoraBAL = LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_BitacoraBAL;
-using CLS_BitacoraInfo = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_BitacoraInfo;
 using CLS_gMaestraBAL = LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL;
-using CLS_gMaestraInfo = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo;
 
 namespace AuditaNET.Classes
 {

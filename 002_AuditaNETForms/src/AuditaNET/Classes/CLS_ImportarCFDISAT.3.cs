@@ -11,7 +11,7 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
@@ -20,7 +20,6 @@ using System.Windows.Forms.VisualStyles;
 using Ionic.Zip;
 using System.ServiceModel.Description;
 using CFDLib.Entities.Complementos.Nomina12;
-using Process = AuditaNET.Views.Processes.ImportarCFDISAT.Process;
 using DevExpress.Utils.Extensions;
 
 namespace AuditaNET.Classes
@@ -485,14 +484,14 @@ namespace AuditaNET.Classes
             LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo cia = companiaBL.GetCompaniaInfo();
 
 
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante cfdi = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante();
+            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante cfdi = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante();
             CLS_gMaestraInfo maestraInfo = new CLS_gMaestraInfo();
             CLS_IoXML_BAL ioxml = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_IoXML_BAL();
             ioxml.FacturakInfo = cia;
             ioxml.IsValid(filename);//verificación de archivo valido
 
             maestraInfo.XML = ioxml.ReadTextFile(filename);
-            cfdi = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(filename);
+            cfdi = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(filename);
 
             maestraInfo = ioxml.GetXMLInfo3_3(maestraInfo, cfdi, bitacora);
 
@@ -516,33 +515,33 @@ namespace AuditaNET.Classes
             string tablaEncabezadoReciboNomina = gMaestraDAl.GetHeaderTableName("gRecibosSAT");
 
             CLS_ReciboSAT_BAL reciboSAT = new CLS_ReciboSAT_BAL();
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante cfdiNomina = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante cfdiNomina = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
             NominaEntity nomina = new NominaEntity();
 
             CLS_gComprobanteInfo gComprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(null, maestraInfo, 0);
             gComprobanteInfo = new CLS_IoXMLBAL().CreategComprobanteObject3_3(gComprobanteInfo, cfdi, filename);
 
             string uuid = maestraInfo.uuid;
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante cfdiRecibo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante cfdiRecibo = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
 
             /* Recibo de nómina */
             if (maestraInfo.Origen == "Recibos de Nómina")
             {
                 // The complement is shared rather than rebuilt, so the payroll node read from the
                 // 3.3 file reaches the 3.2 object unchanged.
-                cfdiNomina.Complemento = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteComplemento();
+                cfdiNomina.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                 cfdiNomina.Complemento.Any = cfdi.Complemento.Any;
 
-                cfdiNomina.Emisor = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteEmisor();
+                cfdiNomina.Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor();
                 cfdiNomina.Emisor.rfc = cfdi.Emisor.Rfc;
                 cfdiNomina.Emisor.nombre = cfdi.Emisor.Nombre;
 
-                cfdiNomina.Receptor = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteReceptor();
+                cfdiNomina.Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor();
                 cfdiNomina.Receptor.rfc = cfdi.Receptor.Rfc;
                 cfdiNomina.Receptor.nombre = cfdi.Receptor.Nombre;
                 // The 3.2 receiver address is filled with empty strings so that consumers of the
                 // 3.2 object find every field set.
-                cfdiNomina.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.t_Ubicacion();
+                cfdiNomina.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion();
                 cfdiNomina.Receptor.Domicilio.calle = "";
                 cfdiNomina.Receptor.Domicilio.noExterior = "";
                 cfdiNomina.Receptor.Domicilio.noInterior = "";
@@ -564,12 +563,12 @@ namespace AuditaNET.Classes
                 cfdiNomina.subTotal = cfdi.SubTotal;
                 cfdiNomina.total = cfdi.Total;
 
-                cfdiNomina.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto>();
+                cfdiNomina.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto>();
                 DataSet ds;
 
-                foreach (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.ComprobanteConcepto concepto in cfdi.Conceptos)
+                foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto concepto in cfdi.Conceptos)
                 {
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto conceptoNomina = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteConcepto();
+                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto conceptoNomina = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto();
                     conceptoNomina.cantidad = concepto.Cantidad;
                     conceptoNomina.descripcion = concepto.Descripcion;
                     conceptoNomina.importe = concepto.Importe;

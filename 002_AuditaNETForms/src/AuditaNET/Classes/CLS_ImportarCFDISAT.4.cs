@@ -19,8 +19,8 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.Pagos
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
 using LORVAVEX.EVRERA;
-using Cfdi32 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2;
-using Cfdi33 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3;
+using Cfdi32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
+using Cfdi33 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 
 namespace AuditaNET.Classes
 {
@@ -281,7 +281,7 @@ namespace AuditaNET.Classes
                                     // version-specific call below fills it in.
                                     CLS_gComprobanteInfo cLS_gComprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(null, cLS_gMaestraInfo, 0);
                                     Cfdi33.Comprobante comprobante33 = new Cfdi33.Comprobante();
-                                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobante32 = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
                                     string versionComprobante2 = cLS_gMaestraSAT_BAL.GetVersionComprobante(cLS_gMaestraInfo.XML);
                                     // Any version other than "3.3" reaching this branch is read as
                                     // 3.2; "4.0" never gets here.
@@ -311,7 +311,7 @@ namespace AuditaNET.Classes
                                     }
                                     else
                                     {
-                                        comprobante32 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(item);
+                                        comprobante32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(item);
                                         cLS_gMaestraInfo = cLS_IoXML_BAL2.GetXMLInfo(cLS_gMaestraInfo, comprobante32, cLS_BitacoraInfo);
                                         cLS_IoXML_BAL2.SetImpuestoISH(ref cLS_gMaestraInfo, comprobante32);
                                         cLS_gComprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(cLS_gComprobanteInfo, comprobante32, item);
@@ -371,7 +371,7 @@ namespace AuditaNET.Classes
                                     if (cLS_gMaestraInfo.Origen == "Recibos de Nómina")
                                     {
                                         CLS_ReciboSAT_BAL cLS_ReciboSAT_BAL = new CLS_ReciboSAT_BAL();
-                                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante comprobante = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                        LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
                                         // The receipt reader takes the 3.2 type, so a 3.3
                                         // comprobante is copied into one. The receiver address
                                         // fields are set to empty strings, and the unit comes from

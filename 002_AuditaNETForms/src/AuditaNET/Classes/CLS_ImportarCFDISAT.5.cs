@@ -162,9 +162,9 @@ namespace AuditaNET.Classes
                                 // configuration and grouping lists.
                                 gMaestra.XML = obj.ReadTextFile(FileName, null);
                                 #region CFDi 3.2
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo gCom = CLS_IoXMLBAL.CreategComprobanteObject(null, gMaestra);
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gCom = CLS_IoXMLBAL.CreategComprobanteObject(null, gMaestra);
                                 // Creando variable de comprobante.
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante comprobante = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante();
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante();
                                 Comprobante comprobante32 = new Comprobante();
                                 string VersionComp = gMaestraSAT_BAL.GetVersionComprobante(gMaestra.XML);
                                 #region CFDi 3.3
@@ -174,7 +174,7 @@ namespace AuditaNET.Classes
                                 if (VersionComp == "3.3")
                                 {
                                     // Cargando la informaciòn del comprobante
-                                    comprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FileName);
+                                    comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(FileName);
                                     //Obteniendo la información del XML que no está almacenada en el Info creado
                                     gMaestra = obj.GetXMLInfo3_3(gMaestra, comprobante, entityInfo);
 
@@ -311,7 +311,7 @@ namespace AuditaNET.Classes
                                 #region Complementos de Recibos
                                 #region Recibo de Nomina CFDi 3.3
                                 CLS_ReciboSAT_BAL reciboObj = new CLS_ReciboSAT_BAL();
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante ComprobanteTemp = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante ComprobanteTemp = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
                                 Nomina12Entity reciboObj12 = new Nomina12Entity();
                                 List<Nomina12Entity> recibo12Obj = new List<Nomina12Entity>();
                                 NominaEntity reciboObj11 = new NominaEntity();
@@ -335,7 +335,7 @@ namespace AuditaNET.Classes
                                         ComprobanteTemp.Receptor.nombre = comprobante.Receptor.Nombre;
                                         // The 3.3 receiver has no address, so every address field
                                         // is set to "" instead of being left null.
-                                        ComprobanteTemp.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.t_Ubicacion();
+                                        ComprobanteTemp.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion();
                                         ComprobanteTemp.Receptor.Domicilio.calle = "";
                                         ComprobanteTemp.Receptor.Domicilio.noExterior = "";
                                         ComprobanteTemp.Receptor.Domicilio.noInterior = "";
@@ -357,7 +357,7 @@ namespace AuditaNET.Classes
                                         ComprobanteTemp.subTotal = comprobante.SubTotal;
                                         ComprobanteTemp.total = comprobante.Total;
                                         ComprobanteTemp.Conceptos = new List<ComprobanteConcepto>();
-                                        foreach (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.ComprobanteConcepto con in comprobante.Conceptos)
+                                        foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto con in comprobante.Conceptos)
                                         {
                                             ComprobanteConcepto conTemp = new ComprobanteConcepto();
                                             conTemp.cantidad = con.Cantidad;

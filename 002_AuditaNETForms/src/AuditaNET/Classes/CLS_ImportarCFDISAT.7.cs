@@ -62,7 +62,7 @@ namespace AuditaNET.Classes
                 var _agrupacionesBAL = new CLS_AgrupacionesSAT_BAL();
                 var _agrupacionesList = _agrupacionesBAL.GetAgreupacionesDefault();
 
-                var _comconBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ComConBAL();
+                var _comconBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ComConBAL();
                 var _comconList = _comconBAL.GetEntityObjects();
 
                 // Obtener la estructura de las tablas a utilizar, tabla de datos y detalle de datos.
@@ -388,8 +388,8 @@ namespace AuditaNET.Classes
                                     _gMaestraInfo.XML = _ioxmlBAL32.ReadTextFile(_fileName, null);
 
                                     var _gComprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(null, _gMaestraInfo, 0);
-                                    var _cfdComprobante3_3 = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante();
-                                    var _cfdComprobante = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                    var _cfdComprobante3_3 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante();
+                                    var _cfdComprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
 
                                     // Only "3.3" takes the 3.3 reader. Any other version read from
                                     // this file goes through the 3.2 reader.
@@ -397,7 +397,7 @@ namespace AuditaNET.Classes
 
                                     if (versionComprobanteX == "3.3")
                                     {
-                                        _cfdComprobante3_3 = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(_fileName);
+                                        _cfdComprobante3_3 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(_fileName);
                                         _gMaestraInfo = _ioxmlBAL32.GetXMLInfo3_3(_gMaestraInfo, _cfdComprobante3_3, _gBitacoraInfo);
                                         _ioxmlBAL32.SetRetencionesLocales33(_cfdComprobante3_3);
                                         _ioxmlBAL32.SetImpuestoISH(ref _gMaestraInfo, _cfdComprobante3_3);
@@ -432,7 +432,7 @@ namespace AuditaNET.Classes
                                     }
                                     else
                                     {
-                                        _cfdComprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(_fileName);
+                                        _cfdComprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(_fileName);
                                         _gMaestraInfo = _ioxmlBAL32.GetXMLInfo(_gMaestraInfo, _cfdComprobante, _gBitacoraInfo);
                                         _ioxmlBAL32.SetImpuestoISH(ref _gMaestraInfo, _cfdComprobante);
                                         _ioxmlBAL32.SetTrasladosLocales32(_cfdComprobante);
@@ -515,7 +515,7 @@ namespace AuditaNET.Classes
                                     if (_gMaestraInfo.Origen == "Recibos de Nómina")
                                     {
                                         var _reciboSAT_BAL = new CLS_ReciboSAT_BAL();
-                                        var _cfdComprobante32 = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante();
+                                        var _cfdComprobante32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
 
 
                                         // The nómina readers take a 3.2 Comprobante. A 3.3
@@ -523,7 +523,7 @@ namespace AuditaNET.Classes
                                         // the fields the readers use are carried over.
                                         if (versionComprobanteX == "3.3")
                                         {
-                                            _cfdComprobante32.Complemento = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.ComprobanteComplemento();
+                                            _cfdComprobante32.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                                             _cfdComprobante32.Complemento.Any = _cfdComprobante3_3.Complemento.Any;
 
                                             _cfdComprobante32.Emisor = new ComprobanteEmisor();

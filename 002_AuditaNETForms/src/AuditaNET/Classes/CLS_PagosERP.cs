@@ -14,7 +14,7 @@ using System.Net.Mail;
 using System.Reflection;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks;
-using ConsoftLicenseService = LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService;
+using ConsoftLicenseService = LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer;

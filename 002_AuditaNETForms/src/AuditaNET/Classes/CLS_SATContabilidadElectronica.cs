@@ -5,7 +5,6 @@ using System.Net;
 using System.Windows.Forms;
 using mshtml;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ContabilidadElectronica;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 using ClosedXML.Excel;

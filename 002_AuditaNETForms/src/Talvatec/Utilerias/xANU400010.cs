@@ -1062,7 +1062,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                         // The IDs of all selected rows are passed together as one comma-separated
                         // parameter, for example "12,15,40".
                         DataRowView Row = (DataRowView)this.TempGridCheckMarkSelection.GetSelectedRow(0);
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo EntityObject = null;
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo EntityObject = null;
 
                         var Bll = new CLS_gMaestraSAT_BAL();
                         EntityObject = Bll.GetEntityObjects(Convert.ToInt32(Row["ID"]));
@@ -1089,9 +1089,9 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
 
                         Parameters.Add(comprobantes);
 
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL qrcode = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL();
+                        LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL qrcode = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL();
 
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo InfoComprobante = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo();
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo InfoComprobante = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo();
                         CLS_gComproanteSAT_BAL BallComp = new CLS_gComproanteSAT_BAL();
                         InfoComprobante = BallComp.GetEntityObject(EntityObject.ID);
                         if (InfoComprobante != null)
@@ -1222,15 +1222,15 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
 
                                 Splash.SetDescription(string.Format("{0} de {1}", i + 1, TempGridCheckMarkSelection.SelectedCount));
                                 
-                                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo EntityObject = Bll.GetEntityObjects(Convert.ToInt32(Row["ID"]));
+                                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo EntityObject = Bll.GetEntityObjects(Convert.ToInt32(Row["ID"]));
 
                                     string fileName = $"{EntityObject.uuid}.PDF";
                                     string ptah = System.IO.Path.Combine(SelectedFolder.SelectedPath, fileName);
 
-                                    LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL qrcode = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_QRCodeBAL();
+                                    LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL qrcode = new LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL();
 
                                     CLS_gComproanteSAT_BAL BallComp = new CLS_gComproanteSAT_BAL();
-                                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gComprobanteInfo InfoComprobante = BallComp.GetEntityObject(EntityObject.ID);
+                                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo InfoComprobante = BallComp.GetEntityObject(EntityObject.ID);
                                     if (InfoComprobante != null)
                                     {
                                         // The QR image is stored under key 99 for this record
@@ -1249,7 +1249,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                                         if (FileAttachments != null && FileAttachments.Id > 0)
                                         {
                                             LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(ptah, FileAttachments.FileData);
-                                            LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", EntityObject.Serie, EntityObject.Folio), "", 0, "Descarga OK", EntityObject.TipoComprobante, "");
+                                            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", EntityObject.Serie, EntityObject.Folio), "", 0, "Descarga OK", EntityObject.TipoComprobante, "");
                                         }
                                     }
                                     else
