@@ -163,7 +163,7 @@ namespace AuditaNET.Forms
         #endregion CONSTRUCTOR
         
         private CLS_GeneralConfig_Info generalConfig;
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL generalConfigBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+        CLS_GeneralConfig_BAL generalConfigBAL = new CLS_GeneralConfig_BAL();
         #region METHODS
         #region LOAD_SETTINGS
         /// <summary>
@@ -220,7 +220,7 @@ namespace AuditaNET.Forms
                 DescargarACBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
                 VerPDFBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
 
-                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info auditaGeneralConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                CLS_GeneralConfig_Info auditaGeneralConfig = new CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                 CurrentSettings = new xANC110012.GeneralSettings
                 {
                     SatelliteName = "AUDITANET"

@@ -314,7 +314,7 @@ namespace AuditaNET.Forms {
             TableNameComboBoxEdit.Text = string.Empty;
         }
 
-        public CLS_ExternalTable_InfoServerConfig LoadConfig() {
+        public EntityObjects.CLS_ExternalTable_InfoServerConfig LoadConfig() {
             ServerConfig = new EntityObjects.CLS_ExternalTable_Info();
 
             ServerConfig = ServerConfig.LoadOrSaveFromFile(FileConfigName);
@@ -325,7 +325,7 @@ namespace AuditaNET.Forms {
             return null;
         }
     
-         public List<CLS_ExternalTable_InfoBindingFieldsField> LoadFieldsConfig() {
+         public List<EntityObjects.CLS_ExternalTable_InfoBindingFieldsField> LoadFieldsConfig() {
             ServerConfig = new EntityObjects.CLS_ExternalTable_Info();
 
             ServerConfig = ServerConfig.LoadOrSaveFromFile(FileConfigName);

@@ -34,7 +34,7 @@ namespace AuditaNET.Forms
         LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack CallBack;
         LORVAVEX.MINETRA.WinForms.Common.GridCheckBoxRowSelector TempGridCheckMarkSelection;
 
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
+        CLS_GeneralConfig_Info GeneralConfigInfo;
 
         private System.ComponentModel.IContainer components;
 

@@ -42,7 +42,7 @@ namespace AuditaNET.Forms
         LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack CallBack;
         LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash Splash;
         private LORVAVEX.MINETRA.WinForms.Common.GridCheckBoxRowSelector TempGridCheckMarkSelection;
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
+        CLS_GeneralConfig_Info GeneralConfigInfo;
         public xANR110314()
         {
             InitializeComponent();
@@ -528,8 +528,8 @@ namespace AuditaNET.Forms
 
                     SetProgramMessage("Cargando información");
 
-                    LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL GeneralConfigBAL =
-                        new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+                    CLS_GeneralConfig_BAL GeneralConfigBAL =
+                        new CLS_GeneralConfig_BAL();
                     GeneralConfigInfo = GeneralConfigBAL.GetGeneralConfigInfo();
 
                     // loadActualDate leaves bEnableEvents false; the finally block below sets it

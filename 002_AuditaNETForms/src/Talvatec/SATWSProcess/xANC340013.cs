@@ -32,7 +32,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
         //States
         LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo CompanyInfo;
         LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL CompanyBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL();
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
+        CLS_GeneralConfig_Info GeneralConfigInfo;
         DevExpress.XtraSplashScreen.SplashScreenManager splash;
         int ExecMonitor = 0;
 
@@ -334,7 +334,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                 LoadData();
 
                 //Configuración general
-                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL GeneralConfigBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+                CLS_GeneralConfig_BAL GeneralConfigBAL = new CLS_GeneralConfig_BAL();
                 GeneralConfigInfo = GeneralConfigBAL.GetGeneralConfigInfo();
                 bool IsValid = true;
                 // The configuration counts as saved only when it exists and has a positive Id.
