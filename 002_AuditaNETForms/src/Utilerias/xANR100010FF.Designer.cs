@@ -395,7 +395,7 @@ namespace AuditaNET.Forms.Utilerias
 
 		private LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack Callback;
         private LORVAVEX.EVRERA.Controls.CTRL_LoadingSplash LoadingSplash;
-        private LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_ImpuestoProductoBAL ImpuestoProductoBAL;
+        private CLS_ImpuestoProductoBAL ImpuestoProductoBAL;
 
         private DevExpress.XtraBars.BarButtonItem BuildBarButtonItem;
         private DevExpress.XtraBars.Ribbon.RibbonPage OptionsRibbonPage;
