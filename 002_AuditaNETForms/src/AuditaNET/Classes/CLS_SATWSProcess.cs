@@ -16,7 +16,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 
 using AuditaNET.Requester;
-using SOAP = LORVAVEX.EVRERA.BusinessLayer.CLS_WebService.SOAP;
+using SOAP = ConnectorSATCore.BusinessLayer.CLS_WebService.SOAP;
 using System.Linq;
 
 using System.Web;
