@@ -25,5 +25,11 @@ namespace Microsoft.Office.Interop.Excel
 
         /// <summary>The cells of the active sheet.</summary>
         public Range Cells => ActiveSheet?.Cells;
+
+        /// <summary>Closes the workbooks still open.</summary>
+        public void Quit()
+        {
+            Workbooks.Close();
+        }
     }
 }
