@@ -142,13 +142,13 @@ namespace AuditaNET.Forms {
         private void ReadControls() {
             try {
 
-                CLS_ExternalTable_InfoServerConfig serverItem = new CLS_ExternalTable_InfoServerConfig();
+                EntityObjects.CLS_ExternalTable_InfoServerConfig serverItem = new EntityObjects.CLS_ExternalTable_InfoServerConfig();
                 ServerConfig = new EntityObjects.CLS_ExternalTable_Info();
 
                 ServerConfig = ServerConfig.LoadOrSaveFromFile(FileConfigName);
 
                 if (ServerConfig == null || ServerConfig.ServerConfig.Count <= 0) {
-                    serverItem = new CLS_ExternalTable_InfoServerConfig();
+                    serverItem = new EntityObjects.CLS_ExternalTable_InfoServerConfig();
                     ServerConfig.ServerConfig.Add(serverItem);
                 }
                 else {
@@ -167,10 +167,10 @@ namespace AuditaNET.Forms {
                 EntityObjects.CLS_ExternalTable_InfoBindingFields bindingFields = new EntityObjects.CLS_ExternalTable_InfoBindingFields();
                 bindingFields.ConfigId = 1;
                 bindingFields.ConfigKey = "1";
-                bindingFields.Field = new List<CLS_ExternalTable_InfoBindingFieldsField>();
+                bindingFields.Field = new List<EntityObjects.CLS_ExternalTable_InfoBindingFieldsField>();
 
                 foreach (DataRow item in ((DataTable)FielNameGridControl.DataSource).Rows) {
-                    CLS_ExternalTable_InfoBindingFieldsField field = new CLS_ExternalTable_InfoBindingFieldsField();
+                    EntityObjects.CLS_ExternalTable_InfoBindingFieldsField field = new EntityObjects.CLS_ExternalTable_InfoBindingFieldsField();
                     field.FieldName = item[0].ToString();
                     field.BindingFieldName = item[1].ToString();
                     bindingFields.Field.Add(field);
@@ -361,7 +361,7 @@ namespace AuditaNET.Forms {
                             return ((x.ConfigId == 1) && (x.ConfigKey == "1"));
                         });
                         if (bindingFields != null && bindingFields.Field.Count > 0) {
-                            foreach (CLS_ExternalTable_InfoBindingFieldsField field in bindingFields.Field) {
+                            foreach (EntityObjects.CLS_ExternalTable_InfoBindingFieldsField field in bindingFields.Field) {
                                 dt.Rows.Add(field.FieldName, field.BindingFieldName);
                             }
                         }
