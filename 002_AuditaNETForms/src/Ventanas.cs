@@ -323,6 +323,16 @@ namespace AuditaNET.Forms.SATWSProcess
     {
         public bool IsAuto { get; set; }
     }
+
+    /// <summary>The companies' settings that xANC990010 opens (its "Configurar Empresas").</summary>
+    public class xANC980010 : eBookGeneralRibbonForm
+    {
+    }
+
+    /// <summary>The sending settings that xANC990010 opens (its "Configurar Envío").</summary>
+    public class xANC980011 : eBookGeneralRibbonForm
+    {
+    }
 }
 
 namespace AuditaNET.Forms.SATProcess
