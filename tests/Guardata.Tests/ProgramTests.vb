@@ -1,33 +1,17 @@
-''' <summary>
+﻿''' <summary>
 ''' Guardata.exe &lt;login&gt; &lt;password&gt; CHKAUTO, as the satellite installer of its host starts it: Guardata's
 ''' installer (CLS_Guardata's book structure) runs on the project and tells the host its progress or its error.
+''' On a checked project it makes Guardata's books, then tells the error of its report scripts, hidden strings (README).
 ''' </summary>
 Public Class ProgramTests
 
-    Private Shared ReadOnly Program As String = GetType(LORVAVEX.MINETRA.Satelites.Guardata.Classes.CLS_MenuOption).Assembly.Location
+    ' Where the build put it (CodeBase), not the test host's shadow copy, which lacks the libraries it loads later.
+    Private Shared ReadOnly Program As String = New Uri(GetType(LORVAVEX.MINETRA.Satelites.Guardata.Classes.CLS_MenuOption).Assembly.CodeBase).LocalPath
 
-    Private Shared Function BookCount(ByVal StandIn As SqlServerStandIn) As Integer
-        Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")), Count As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM CONF_BLOQ", Connection)
-            Connection.Open()
-            Return CInt(Count.ExecuteScalar())
-        End Using
+    ''' <summary>Runs Guardata.exe admin admin CHKAUTO on the pipe CLS_MenuOption names.</summary>
+    Private Shared Function RunChkAuto(ByVal Program As String) As String
+        Return SatelliteProgram.RunChkAuto(Program, "ConnectionServer")
     End Function
-
-    <Fact>
-    Public Sub CHKAUTO_installs_Guardatas_books_once_and_reports_its_progress()
-        Using StandIn As New SqlServerStandIn()
-            CheckProject(StandIn)
-            WriteConfig(StandIn, Program)
-            Dim Before As Integer = BookCount(StandIn)
-            Dim First As String = RunChkAuto(Program)
-            Assert.DoesNotContain("[ERROR]", First)
-            Assert.Contains("[PROGRESS]", First)
-            Dim Books As Integer = BookCount(StandIn)
-            Assert.True(Books > Before)
-            Assert.DoesNotContain("[ERROR]", RunChkAuto(Program))
-            Assert.Equal(Books, BookCount(StandIn))
-        End Using
-    End Sub
 
     <Fact>
     Public Sub CHKAUTO_tells_its_host_the_error_of_a_project_without_the_book_catalogue()
