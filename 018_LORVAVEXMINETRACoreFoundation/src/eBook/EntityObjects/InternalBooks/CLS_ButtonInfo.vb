@@ -31,6 +31,7 @@ Namespace eBook.EntityObjects.InternalBooks
             DocumentBooks
             Polizas
             SubSet
+            DASH_NUEVO
         End Enum
 
         ''' <summary>
@@ -56,6 +57,8 @@ Namespace eBook.EntityObjects.InternalBooks
             Screen
             SubLibro
             Subsets
+            BOTON
+            BUTTON
         End Enum
 
         ''' <summary>
@@ -81,6 +84,18 @@ Namespace eBook.EntityObjects.InternalBooks
             Reporte
             ''' <summary>A report of the books, as Guardata names it.</summary>
             ReportGenerator = Reporte
+            Action
+            DLLExecute
+            Form
+            Invoke
+            Parameter
+            Process
+            SATELITE
+            SQLStatement
+            ''' <summary>AuditaNET's names of the program, element and procedure kinds.</summary>
+            MinetraExe = Exe
+            MinetraOption = ElementoDeMinetra
+            PROCEDIMIENTO = StoredProcedure
         End Enum
 
 
@@ -202,6 +217,15 @@ Namespace eBook.EntityObjects.InternalBooks
         <DesignOnly(False)>
         <DisplayName("Uso del Botón")>
         Public Property Description As String = String.Empty
+
+        ''' <summary>The key by which the satellites find their own button again (SYNCSATDASH...).</summary>
+        <Category("Datos")>
+        <DisplayName("Código del Botón")>
+        Public Property Code As String = String.Empty
+
+        <Category("Datos")>
+        <DisplayName("Grupo del Botón")>
+        Public Property GroupKey As String = String.Empty
 
         <Category("Datos")>
         <Description("Indica el...")>
