@@ -22,10 +22,10 @@ namespace AuditaNET.Forms
     public partial class xANC110013 : LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
     {
         #region MEMBERS
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo> m_gMaestraList;
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo> m_gMaestraVigeList;
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo> m_gMaestraCancList;
-        private List<LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_AgrupacionesInfo> AgrupacionesList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo> m_gMaestraList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo> m_gMaestraVigeList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo> m_gMaestraCancList;
+        private List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_AgrupacionesInfo> AgrupacionesList;
         private List<string> columnasNuevas = new List<string>();
         private LORVAVEX.MINETRA.WinForms.Common.GridCheckBoxRowSelector TempGridCheckMarkSelection;
         private DataTable dtFacturasImpuestos;
@@ -163,7 +163,7 @@ namespace AuditaNET.Forms
         #endregion CONSTRUCTOR
         
         private CLS_GeneralConfig_Info generalConfig;
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL generalConfigBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+        CLS_GeneralConfig_BAL generalConfigBAL = new CLS_GeneralConfig_BAL();
         #region METHODS
         #region LOAD_SETTINGS
         /// <summary>
@@ -194,13 +194,13 @@ namespace AuditaNET.Forms
                     , ShowTaxes = guardataGeneralConfig.MostrarImpuestos
                     , ShowTaxesDetail = guardataGeneralConfig.MostrarImpuestosDet
                     , ShowTaxesSum = guardataGeneralConfig.MostrarImpuestosSum
-                    , FieldsMaestra = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo.FieldNames()
-                    , GruposBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposComprobantesBAL()
-                    , GruposNombresBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GruposNombresBAL()
+                    , FieldsMaestra = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames()
+                    , GruposBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposComprobantesBAL()
+                    , GruposNombresBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_GruposNombresBAL()
                     , m_gMaestraBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL()
-                    , AgrupacionesBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_AgrupacionesBAL()
+                    , AgrupacionesBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL()
                     , ComprobanteBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gComprobanteBAL()
-                    , ReciboBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_ReciboBAL()
+                    , ReciboBAL = new LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_ReciboBAL()
                     , TipoMigracion = guardataGeneralConfig.TipoMigracion
                 };
                 // A null grouping list is replaced with an empty one so that later lookups can
@@ -220,7 +220,7 @@ namespace AuditaNET.Forms
                 DescargarACBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
                 VerPDFBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
 
-                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info auditaGeneralConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                CLS_GeneralConfig_Info auditaGeneralConfig = new CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                 CurrentSettings = new xANC110012.GeneralSettings
                 {
                     SatelliteName = "AUDITANET"

@@ -34,7 +34,7 @@ namespace AuditaNET.Forms
         LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack CallBack;
         LORVAVEX.MINETRA.WinForms.Common.GridCheckBoxRowSelector TempGridCheckMarkSelection;
 
-        LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_GeneralConfig_Info GeneralConfigInfo;
+        CLS_GeneralConfig_Info GeneralConfigInfo;
 
         private System.ComponentModel.IContainer components;
 
@@ -923,7 +923,7 @@ namespace AuditaNET.Forms
                         {
                             for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_gMaestraInfo _gMaestraInfo = null;
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo _gMaestraInfo = null;
                                 DataRowView dataRowView = (DataRowView)this.TempGridCheckMarkSelection.GetSelectedRow(i);
 
                                 if (dataRowView["RFC"].ToString() == "*****")
