@@ -1,3 +1,4 @@
+using NorlaTix.Tests;
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -5,7 +6,6 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using AuditaNET.Classes;
-using BlackListsNET.Core.Tests;
 using Xunit;
 
 [assembly: CollectionBehavior(DisableTestParallelization = true)]

@@ -1,3 +1,4 @@
+using NorlaTix.Tests;
 using System;
 using System.Collections.Generic;
 using System.Data;

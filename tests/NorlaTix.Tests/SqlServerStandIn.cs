@@ -14,10 +14,10 @@ namespace NorlaTix.Tests
     /// </summary>
     public sealed class SqlServerStandIn : IDisposable
     {
-        private readonly Process _process;
+        private Process _process;
         private readonly string _data = Path.Combine(Path.GetTempPath(), "sqlstandin-" + Guid.NewGuid().ToString("N"));
 
-        public int Port { get; }
+        public int Port { get; private set; }
 
         public SqlServerStandIn()
         {
@@ -26,41 +26,38 @@ namespace NorlaTix.Tests
             if (!File.Exists(dll))
                 Run("dotnet", "build \"" + Path.Combine(root, "stubs", "SqlServer", "SqlServer.csproj") + "\"");
 
-            var socket = new TcpListener(IPAddress.Loopback, 0);
-            socket.Start();
-            Port = ((IPEndPoint)socket.LocalEndpoint).Port;
-            socket.Stop();
             Directory.CreateDirectory(_data);
 
-            _process = Process.Start(new ProcessStartInfo("dotnet", string.Format("\"{0}\" --port {1} --data \"{2}\" --init \"{3}\"", dll, Port, _data, Path.Combine(root, "database")))
+            // The stand-in says on its output when it listens: a port that another test's stand-in took between the
+            // probe and the start makes it stop, and another free port is tried, so that no test talks to another's server.
+            for (int attempt = 1; attempt <= 5; attempt++)
             {
-                UseShellExecute = false,
-                RedirectStandardOutput = true,
-                RedirectStandardError = true
-            });
-            _process.OutputDataReceived += (s, e) => { };
-            _process.ErrorDataReceived += (s, e) => { };
-            _process.BeginOutputReadLine();
-            _process.BeginErrorReadLine();
+                var socket = new TcpListener(IPAddress.Loopback, 0);
+                socket.Start();
+                Port = ((IPEndPoint)socket.LocalEndpoint).Port;
+                socket.Stop();
 
-            DateTime limit = DateTime.Now.AddSeconds(60);
-            while (true)
-            {
-                try
+                var listening = new ManualResetEvent(false);
+                _process = Process.Start(new ProcessStartInfo("dotnet", string.Format("\"{0}\" --port {1} --data \"{2}\" --init \"{3}\"", dll, Port, _data, Path.Combine(root, "database")))
                 {
-                    using (var client = new TcpClient())
-                    {
-                        client.Connect(IPAddress.Loopback, Port);
-                        break;
-                    }
-                }
-                catch (SocketException)
+                    UseShellExecute = false,
+                    RedirectStandardOutput = true,
+                    RedirectStandardError = true
+                });
+                _process.OutputDataReceived += (s, e) => { if (e.Data != null && e.Data.Contains("listening on")) listening.Set(); };
+                _process.ErrorDataReceived += (s, e) => { };
+                _process.BeginOutputReadLine();
+                _process.BeginErrorReadLine();
+
+                DateTime limit = DateTime.Now.AddSeconds(60);
+                while (!listening.WaitOne(200))
                 {
-                    if (_process.HasExited || DateTime.Now > limit)
-                        throw new Exception("The SQL Server stand-in did not start.");
-                    Thread.Sleep(200);
+                    if (_process.HasExited) break;
+                    if (DateTime.Now > limit) throw new Exception("The SQL Server stand-in did not start.");
                 }
+                if (listening.WaitOne(0)) return;
             }
+            throw new Exception("The SQL Server stand-in did not start.");
         }
 
         public string ConnectionString(string database)
