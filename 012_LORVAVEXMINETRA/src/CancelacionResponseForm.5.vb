@@ -40,7 +40,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                         Select Case status.ToUpper
                             Case TypeCFD.Gasto.ToString.ToUpper
                                 If v2022 Then
-                                    Dim oGasto As LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL = New CLS_gMaestraSAT_BAL()
+                                    Dim oGasto As Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL = New CLS_gMaestraSAT_BAL()
                                     Dim lstGastos = oGasto.GetEntityObjectsByUUID(uuid.UUID, New CLS_gMaestraSATFieldNames())
 
                                     If lstGastos IsNot Nothing Then

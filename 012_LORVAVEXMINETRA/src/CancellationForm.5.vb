@@ -71,7 +71,7 @@ Partial Public NotInheritable Class CancellationForm
                     Select Case PstrSourceApp.ToUpper
                         Case "COMPROBANTESSAT"
                             If gv_GuardataExists Then
-                                Dim gf_gMaestraSAT_BAL As LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL = New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL
+                                Dim gf_gMaestraSAT_BAL As LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL = New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL
                                 Dim gf_CLS_gMaestra As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo = gf_gMaestraSAT_BAL.GetEntityObjectsByUUID(gf_FacturasCancelacion_Info_I.UUID, New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_gMaestraSATFieldNames)
                                 If Not gf_CLS_gMaestra Is Nothing Then
                                     ' Keeps only the first letter of the type text, uppercased;
