@@ -837,7 +837,7 @@ Public Class CLS_SerieBAL
             BookFields.Length = 20
             BookFields.Letter = "A"
             BookFields.Read_Only = False
-            BookFields.SectionType = CLS_TemplateInfo.SECTION_DATA
+            BookFields.SectionType = CLS_TemplateInfo.SECTION_DETAIL
             BookFields.TabIndex = 5
             BookFields.Width = 112
             FieldColl.Add(BookFields)
@@ -854,7 +854,7 @@ Public Class CLS_SerieBAL
             BookFields.Length = 10
             BookFields.Letter = String.Empty
             BookFields.Read_Only = False
-            BookFields.SectionType = CLS_TemplateInfo.SECTION_DATA
+            BookFields.SectionType = CLS_TemplateInfo.SECTION_DETAIL
             BookFields.TabIndex = 10
             BookFields.Width = 112
             FieldColl.Add(BookFields)
@@ -870,7 +870,7 @@ Public Class CLS_SerieBAL
             BookFields.isMandatory = True
             BookFields.Letter = "B"
             BookFields.Read_Only = False
-            BookFields.SectionType = CLS_TemplateInfo.SECTION_DATA
+            BookFields.SectionType = CLS_TemplateInfo.SECTION_DETAIL
             BookFields.TabIndex = 15
             BookFields.Width = 112
             FieldColl.Add(BookFields)
@@ -934,7 +934,7 @@ Public Class CLS_SerieBAL
             BookFields.Length = 10
             BookFields.Letter = String.Empty
             BookFields.Read_Only = False
-            BookFields.SectionType = CLS_TemplateInfo.SECTION_DATA
+            BookFields.SectionType = CLS_TemplateInfo.SECTION_DETAIL
             BookFields.TabIndex = 30
             BookFields.Width = 112
             FieldColl.Add(BookFields)
@@ -946,7 +946,7 @@ Public Class CLS_SerieBAL
             BookFields.Description = My.Resources.Text.TABLE_SERIE_DEFAULT_RETENCION
             BookFields.Documentation = My.Resources.Text.TABLE_SERIE_DOC_RETENCION
             BookFields.FieldName = My.Resources.Resources.TABLE_SERIE_SERIE_RETENCION
-            BookFields.FieldType = CLS_Template_Fields.eFieldType.DATETIME
+            BookFields.FieldType = CLS_Template_Fields.eFieldType.INTEGER
             BookFields.isMandatory = True
             BookFields.Length = 10
             BookFields.Letter = String.Empty
@@ -970,7 +970,7 @@ Public Class CLS_SerieBAL
             BookFields.isMandatory = True
             BookFields.Letter = "I"
             BookFields.Read_Only = False
-            BookFields.SectionType = CLS_TemplateInfo.SECTION_DETAIL
+            BookFields.SectionType = CLS_TemplateInfo.SECTION_DATA
             BookFields.TabIndex = 31
             BookFields.Width = 112
             FieldColl.Add(BookFields)
