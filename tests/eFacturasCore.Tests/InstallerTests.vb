@@ -15,6 +15,8 @@ Public Class InstallerTests
         For Each Book In {"__STRUCTURE_EMISOR_FACTURAK3.3_SERIES__", "ConfiguracionCertificados", "eFact_GralConfig", "eFactCancelacion"}
             Assert.Equal(1, CInt(Project.Scalar("SELECT COUNT(*) FROM CONF_BLOQ WHERE [Name] = '" & Book & "'")))
         Next
+        ' The series' query of the operations' book check reads the series book's header.
+        Assert.Empty(New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_SerieDAO().GetSeriesComprobantes())
     End Sub
 
     <Fact>
