@@ -16,7 +16,7 @@ Public Class ProgramTests
 
     ''' <summary>
     ''' The installer's books all stand after the first run, and once after a second. (After the issued CFD
-    ''' books' column check it stops at the operations' books, whose series book lacks a column: see README.)
+    ''' books' column check and the operations' books it stops at the certificates' table, whose book gets no columns: see README.)
     ''' </summary>
     <Fact>
     Public Sub CHKAUTO_installs_the_books_once_and_reports_its_progress()
