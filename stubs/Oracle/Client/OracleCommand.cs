@@ -10,6 +10,14 @@ namespace Oracle.ManagedDataAccess.Client
 {
     public sealed class OracleCommand
     {
+        readonly SqlCommand built;
+
+        public OracleCommand() { }
+
+        /// <summary>A command that SqlClient built (OracleCommandBuilder).</summary>
+        internal OracleCommand(SqlCommand built) { this.built = built; }
+
+        public OracleTransaction Transaction { get; set; }
         public OracleConnection Connection { get; set; }
         public string CommandText { get; set; } = string.Empty;
         public CommandType CommandType { get; set; } = CommandType.Text;
@@ -20,6 +28,12 @@ namespace Oracle.ManagedDataAccess.Client
         /// <summary>The same call for SqlClient; RefCursor parameters are not sent, the result sets stand for them.</summary>
         internal SqlCommand ToSqlCommand()
         {
+            if (built != null)
+            {
+                built.Connection = Connection?.Sql;
+                built.Transaction = Transaction?.Sql;
+                return built;
+            }
             var command = new SqlCommand(CommandText, Connection?.Sql) { CommandType = CommandType };
             foreach (var p in Parameters)
             {
@@ -30,6 +44,7 @@ namespace Oracle.ManagedDataAccess.Client
                     Value = p.Value ?? DBNull.Value,
                 });
             }
+            command.Transaction = Transaction?.Sql;
             return command;
         }
     }

@@ -41,6 +41,11 @@ namespace Oracle.ManagedDataAccess.Client
 
         public void Close() { Sql.Close(); }
 
+        public OracleTransaction BeginTransaction(System.Data.IsolationLevel isolationLevel)
+        {
+            return new OracleTransaction(Sql.BeginTransaction(isolationLevel));
+        }
+
         public void Dispose() { Sql.Dispose(); }
 
         /// <summary>The SqlClient connection string of the stand-in database that an Oracle connection string names.</summary>
