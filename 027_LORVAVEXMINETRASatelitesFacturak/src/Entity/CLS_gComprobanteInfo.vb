@@ -604,6 +604,37 @@ Public Class CLS_gComprobanteInfo
                 Return "ReceptorUsoCFDI"
             End Get
         End Property
+        ''' <summary>CFDI 4.0's global-information period and months, export key, issuer's acquiring-party attribute and the receiver's fiscal address and regime.</summary>
+        Public Overridable ReadOnly Property PeriodicidadSAT As String
+            Get
+                Return "PeriodicidadSAT"
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Meses As String
+            Get
+                Return "Meses"
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Exportacion As String
+            Get
+                Return "Exportacion"
+            End Get
+        End Property
+        Public Overridable ReadOnly Property EmisorFacAtrAdquerente As String
+            Get
+                Return "EmisorFacAtrAdquerente"
+            End Get
+        End Property
+        Public Overridable ReadOnly Property DomicilioFiscalReceptor As String
+            Get
+                Return "DomicilioFiscalReceptor"
+            End Get
+        End Property
+        Public Overridable ReadOnly Property RegimenFiscalReceptor As String
+            Get
+                Return "RegimenFiscalReceptor"
+            End Get
+        End Property
         Public Overridable ReadOnly Property CondicionesDePago As String
             Get
                 Return "CondicionesDePago"

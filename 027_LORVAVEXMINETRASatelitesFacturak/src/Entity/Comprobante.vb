@@ -664,6 +664,12 @@ Public Class CLS_gComprobanteDetalleInfo
                 Return "ClaveUnidad"
             End Get
         End Property
+        ''' <summary>CFDI 4.0's tax-object key of the line.</summary>
+        Public Overridable ReadOnly Property ObjetoImp As String
+            Get
+                Return "ObjetoImp"
+            End Get
+        End Property
 
         Public Overridable ReadOnly Property DescuentoC As String
             Get

@@ -958,5 +958,18 @@ Namespace DataLayer
             Return SqlHelper.ExecuteDatatable(query.ToString(), New Hashtable From {{"@FechaInicial", FechaInicial}, {"@FechaFinal", FechaFinal}}, ConnectionString, 900)
         End Function
 
+        ''' <summary>
+        ''' The master record of a UUID read on the given connection under the given field names (the SAT
+        ''' book's data class passes its own), its SAT status among them; Nothing when no row holds the UUID.
+        ''' </summary>
+        Public Function GetEntityObjectsByUUID_Estatus(UUID As String, FieldName As CLS_gMaestraInfo.FieldNames, conn As String) As CLS_gMaestraInfo
+            Dim maestra As New CLS_MAESTRA With {.ConnectionString = conn}
+            Dim table As String = maestra.GetHeaderTableName(BookName)
+            If String.IsNullOrEmpty(table) Then Return Nothing
+            Dim rows As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE {1} = @UUID", table, FieldName.UUID), New Hashtable From {{"@UUID", UUID}}, conn, 0)
+            If rows Is Nothing OrElse rows.Rows.Count = 0 Then Return Nothing
+            Return GetEntityObjects(rows.Rows(0), FieldName)
+        End Function
+
     End Class
 End Namespace

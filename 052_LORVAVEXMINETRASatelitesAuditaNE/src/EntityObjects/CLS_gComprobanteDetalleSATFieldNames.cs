@@ -16,6 +16,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
         public override string Clave { get { return "ClaveSAT"; } }
         public override string ClaveProdServ { get { return "ClaveProdServSAT"; } }
         public override string ClaveUnidad { get { return "ClaveUnidadSAT"; } }
+        public override string ObjetoImp { get { return "ObjetoImpSAT"; } }
         public override string DescuentoC { get { return "DescuentoCSAT"; } }
         public override string Tras_Base { get { return "Tras_BaseSAT"; } }
         public override string Tras_Impuesto { get { return "Tras_ImpuestoSAT"; } }

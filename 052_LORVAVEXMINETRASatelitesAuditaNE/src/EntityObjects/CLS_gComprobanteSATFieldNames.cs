@@ -37,6 +37,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
         public override string ReceptorResidenciafiscal { get { return "ReceptorResidenciafiscalSAT"; } }
         public override string ReceptorNumRegIdTrib { get { return "ReceptorNumRegIdTribSAT"; } }
         public override string ReceptorUsoCFDI { get { return "ReceptorUsoCFDISAT"; } }
+        public override string PeriodicidadSAT { get { return "PeriodicidadSATSAT"; } }
+        public override string Meses { get { return "MesesSAT"; } }
+        public override string Exportacion { get { return "ExportacionSAT"; } }
+        public override string EmisorFacAtrAdquerente { get { return "EmisorFacAtrAdquerenteSAT"; } }
+        public override string DomicilioFiscalReceptor { get { return "DomicilioFiscalReceptorSAT"; } }
+        public override string RegimenFiscalReceptor { get { return "RegimenFiscalReceptorSAT"; } }
         public override string CondicionesDePago { get { return "CondicionesDePagoSAT"; } }
         public override string FormaDePago { get { return "FormaDePagoSAT"; } }
         public override string CantidadConLetra { get { return "CantidadConLetraSAT"; } }

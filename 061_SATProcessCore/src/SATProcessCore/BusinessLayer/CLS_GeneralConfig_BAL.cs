@@ -31,6 +31,14 @@ namespace SATProcessCore.BusinessLayer
         }
 
         /// <summary>
+        /// The book of the CFDI master downloaded from the SAT, which the SAT master's data class works on.
+        /// </summary>
+        public string MaestraSatBookName
+        {
+            get { return "gMaestraSAT"; }
+        }
+
+        /// <summary>
         /// Stores the configuration: a new one (Id 0) is inserted, an existing one updated.
         /// </summary>
         public int Save(CLS_GeneralConfig_Info GeneralConfigInfo)
