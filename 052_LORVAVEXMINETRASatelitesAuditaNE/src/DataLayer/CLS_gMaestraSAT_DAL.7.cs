@@ -399,7 +399,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 Hashtable parametros = new Hashtable();
                 parametros.Add("@FHA_ALTA_INIPARAM", FhaIni.ToString("MM/dd/yyyy"));
                 parametros.Add("@FHA_ALTA_FINPARAM", FhaFin.ToString("MM/dd/yyyy"));
-                SqlHelper.ExecuteDatatable(Sqlcmd, parametros, ConnectionString);
+                SqlHelper.ExecuteDatatable(Sqlcmd, parametros, ConnectionString, 0);
                 return true;
             }
             catch (Exception)

@@ -8,7 +8,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
     /// Maps the payment receipt add-on to its SAT tables; each BookNameN pairs with FieldNameN, so
     /// the Nth table name and the Nth column-name set must change together.
     /// </summary>
-    public class CLS_ComplementosPagosSATDAL : LORVAVEX.MINETRA.Satelites.Facturak.Data.CLS_ComplementosPagosDAL
+    public class CLS_ComplementosPagosSATDAL : LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.CLS_ComplementosPagosDAL
     {
         /// <summary>
         /// Created once per instance, so every FieldName call returns the same column-name object.
