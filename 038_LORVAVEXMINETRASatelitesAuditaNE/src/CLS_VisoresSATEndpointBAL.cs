@@ -1037,7 +1037,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         MssgGral = "Por favor espere..."
                     });
                 CLS_VisoresSATDataBAL VisoresSATDataBAL = new CLS_VisoresSATDataBAL();
-                CLS_VisorPortalSATBAL VisorPortalSATBAL = new CLS_VisorPortalSATBAL();
+                CLS_VisoresSATBAL VisorPortalSATBAL = new CLS_VisoresSATBAL();
                 // Reads the body of the page just completed, which is the ConsultaIngreso
                 // response.
                 CLS_RootJsonInfo JsonData = JsonConvert.DeserializeObject<CLS_RootJsonInfo>(HideWebBrowser.Document.Body.OuterText,

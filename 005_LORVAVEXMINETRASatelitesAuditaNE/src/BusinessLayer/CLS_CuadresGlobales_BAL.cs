@@ -520,7 +520,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         oTabEstInfo.Header1 = "NumeroMes";
                         oTabEstInfo.Header2 = "NombreMes";
                         oTabEstInfo.TableName = idMeses;
-                        oTabEstInfo.Id = ((CLS_TAB_EST)oHelp).Insert(oTabEstInfo);
+                        oTabEstInfo.Id = oHelp.Insert(oTabEstInfo);
                         idhelp = oTabEstInfo.Id;
                     }
                 }
@@ -562,7 +562,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     oTabEstInfo.Code = string.Format("AF4-{0}", MaestraDAL.GetBookIdbyTableName(idAnios));
                     oTabEstInfo.Header1 = "NumeroAnio";
                     oTabEstInfo.TableName = idAnios;
-                    oTabEstInfo.Id = ((CLS_TAB_EST)oHelp).Insert(oTabEstInfo);
+                    oTabEstInfo.Id = oHelp.Insert(oTabEstInfo);
                     idhelp = oTabEstInfo.Id;
                 }
             }

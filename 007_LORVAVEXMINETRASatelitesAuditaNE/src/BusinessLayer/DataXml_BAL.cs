@@ -310,7 +310,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                             }
 
 
-                            spreadsheetDocument.Close();
+                            spreadsheetDocument.Dispose();
                         }
                     }
                 }

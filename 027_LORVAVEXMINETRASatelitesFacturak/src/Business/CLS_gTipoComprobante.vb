@@ -14,6 +14,11 @@ Namespace Business
             Return MOD_BookStructures.FromFields(AssemblyName, BookName, "Tipos de comprobante", "Nombre", "Descripcion")
         End Function
 
+        ''' <summary>The help that lists the tipos de comprobante by Nombre and Descripcion (the reports' @TIPO question): created once, 0 while the book does not exist.</summary>
+        Public Function GetOrCreateHelp() As Integer
+            Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.GetOrCreateHelp(BookName, "Ayuda de " & BookName, "Nombre", "Descripcion")
+        End Function
+
         ''' <summary>The default records of the book; none stand in the repository, so there is nothing to add.</summary>
         Public Sub FillDefaulDataBase()
         End Sub

@@ -1824,8 +1824,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     entityHelpP.Header1 = "Nombre";
                     entityHelpP.Header2 = "Descripcion";
                     entityHelpP.TableName = nombreTablaOrigen;
-                    // Inserts through the CLS_TAB_EST base and keeps the new id for the caller.
-                    entityHelpP.Id = ((CLS_TAB_EST)dataHelp).Insert(entityHelpP);
+                    // Inserts the help and keeps the new id for the caller.
+                    entityHelpP.Id = dataHelp.Insert(entityHelpP);
                     helpProv = entityHelpP.Id;
                 }
             }

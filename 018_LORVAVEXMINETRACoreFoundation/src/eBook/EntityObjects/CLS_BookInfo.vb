@@ -81,6 +81,7 @@ Namespace eBook.EntityObjects
             Published = Active
             Producccion = Active
             vgActive = Active
+            Empty = Active
             ' Other names of an inactive book.
             Inactivo = Inactive
             Disables = Inactive

@@ -51,6 +51,15 @@ Namespace eBook.BusinessLayer.InternalBooks
             Return ButtonDAL.GetEntityObject(ProgramName, SectionName, Prompt)
         End Function
 
+        ''' <summary>
+        ''' The Id of the button with this Code, 0 when none stands; the satellites' installers save a button against it,
+        ''' so a second run updates the button instead of adding another.
+        ''' </summary>
+        Public Shared Function GetId(ByVal Code As String) As Integer
+            Dim Found As CLS_ButtonInfo = ButtonDAL.FindBy(New CLS_ButtonInfo With {.Code = Code}).Find(Function(b) b.Code = Code)
+            Return If(Found Is Nothing, 0, Found.Id)
+        End Function
+
 #End Region
 
 #Region " Save "

@@ -5,6 +5,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.C
     /// <summary>
     /// Adds no members; marks the issuer as read from the tax authority.
     /// </summary>
-    public class CLS_EmisorSATInfo : CLS_Emisor
+    public class CLS_EmisorSATInfo : LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Emisor
     { }
 }

@@ -5,6 +5,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.C
     /// <summary>
     /// Adds no members; marks goods as read from the tax authority.
     /// </summary>
-    public class CLS_MercanciaSATInfo : CLS_Mercancia
+    public class CLS_MercanciaSATInfo : LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia
     { }
 }

@@ -5,6 +5,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Complementos.C
     /// <summary>
     /// Adds no members; marks the receiver as read from the tax authority.
     /// </summary>
-    public class CLS_ReceptorSATInfo : CLS_Receptor
+    public class CLS_ReceptorSATInfo : LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Receptor
     { }
 }
