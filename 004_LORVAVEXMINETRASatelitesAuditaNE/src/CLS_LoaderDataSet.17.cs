@@ -5,7 +5,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
     using System.Linq;
     using System.Data;
 
-    using LORVAVEX.EVRERA.GLOBAL;
+    using static LORVAVEX.EVRERA.GLOBAL;
 
     public partial class CLS_LoaderDataSet
     {
@@ -15,13 +15,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// updates the existing master and voucher rows, and each further set becomes its own
         /// document. Every row of every set is added to gRecibos.
         /// </summary>
-        private void Load_gRecibos_32_33_40(string XMLFile, CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33, CFDlibSerializer.Entities.Cfd40.Comprobante Comprobante40, int IdMaestra, int IdComprobante, DataSet Ds)
+        private void Load_gRecibos_32_33_40(string XMLFile, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33, CFDlibSerializer.Entities.Cfd40.Comprobante Comprobante40, int IdMaestra, int IdComprobante, DataSet Ds)
         {
             try
             {
                 // This starts as an empty 3.2 voucher. If the master Version is none of "3.2",
                 // "3.3" or "4.0", that empty object is what gets passed to the payroll builders.
-                CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante = new CFDlibSerializer.Entities.Cfd32.Comprobante();
+                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
                 string version = "";
                 // Master ids are 1-based, so the row index is IdMaestra - 1. The origin and
                 // version tests are exact string matches, so case and accents must match. Any
@@ -297,20 +297,20 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// This builds a 3.2 voucher from a 3.3 one, carrying over only the fields the payroll
         /// loader reads.
         /// </summary>
-        public CFDlibSerializer.Entities.Cfd32.Comprobante LoadComprobanteNomina33to32(CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33)
+        public LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante LoadComprobanteNomina33to32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33)
         {
             try
             {
-                CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante = new CFDlibSerializer.Entities.Cfd32.Comprobante();
-                Comprobante.Complemento = new CFDlibSerializer.Entities.Cfd32.ComprobanteComplemento();
+                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
+                Comprobante.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                 Comprobante.Complemento.Any = Comprobante33.Complemento.Any;
-                Comprobante.Emisor = new CFDlibSerializer.Entities.Cfd32.ComprobanteEmisor();
+                Comprobante.Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor();
                 Comprobante.Emisor.rfc = Comprobante33.Emisor.Rfc;
                 Comprobante.Emisor.nombre = Comprobante33.Emisor.Nombre;
-                Comprobante.Receptor = new CFDlibSerializer.Entities.Cfd32.ComprobanteReceptor();
+                Comprobante.Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor();
                 Comprobante.Receptor.rfc = Comprobante33.Receptor.Rfc;
                 Comprobante.Receptor.nombre = Comprobante33.Receptor.Nombre;
-                Comprobante.Receptor.Domicilio = new CFDlibSerializer.Entities.Cfd32.t_Ubicacion();
+                Comprobante.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion();
                 // No address is taken from the source. Every address field is set to an empty
                 // string rather than left null.
                 Comprobante.Receptor.Domicilio.calle = "";
@@ -332,10 +332,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 Comprobante.formaDePago = Comprobante33.FormaPago;
                 Comprobante.subTotal = Comprobante33.SubTotal;
                 Comprobante.total = Comprobante33.Total;
-                Comprobante.Conceptos = new List<CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto>();
-                foreach (CFDlibSerializer.Entities.Cfd33.ComprobanteConcepto Concepto in Comprobante33.Conceptos)
+                Comprobante.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto>();
+                foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto Concepto in Comprobante33.Conceptos)
                 {
-                    CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto Concepto32 = new CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto();
+                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto Concepto32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto();
                     Concepto32.cantidad = Concepto.Cantidad;
                     Concepto32.descripcion = Concepto.Descripcion;
                     Concepto32.importe = Concepto.Importe;
@@ -363,21 +363,21 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// This builds a 3.2 voucher from a 4.0 one. It follows the same field mapping as the 3.3
         /// converter.
         /// </summary>
-        public CFDlibSerializer.Entities.Cfd32.Comprobante LoadComprobanteNomina40to32(CFDlibSerializer.Entities.Cfd40.Comprobante Comprobante40)
+        public LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante LoadComprobanteNomina40to32(CFDlibSerializer.Entities.Cfd40.Comprobante Comprobante40)
         {
             try
             {
-                CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante = new CFDlibSerializer.Entities.Cfd32.Comprobante();
-                Comprobante.Complemento = new CFDlibSerializer.Entities.Cfd32.ComprobanteComplemento();
+                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
+                Comprobante.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                 // ToList builds a new list from the 4.0 complement items.
                 Comprobante.Complemento.Any = Comprobante40.Complemento.Any.ToList();
-                Comprobante.Emisor = new CFDlibSerializer.Entities.Cfd32.ComprobanteEmisor();
+                Comprobante.Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor();
                 Comprobante.Emisor.rfc = Comprobante40.Emisor.Rfc;
                 Comprobante.Emisor.nombre = Comprobante40.Emisor.Nombre;
-                Comprobante.Receptor = new CFDlibSerializer.Entities.Cfd32.ComprobanteReceptor();
+                Comprobante.Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor();
                 Comprobante.Receptor.rfc = Comprobante40.Receptor.Rfc;
                 Comprobante.Receptor.nombre = Comprobante40.Receptor.Nombre;
-                Comprobante.Receptor.Domicilio = new CFDlibSerializer.Entities.Cfd32.t_Ubicacion();
+                Comprobante.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion();
                 Comprobante.Receptor.Domicilio.calle = "";
                 Comprobante.Receptor.Domicilio.noExterior = "";
                 Comprobante.Receptor.Domicilio.noInterior = "";
@@ -399,10 +399,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 Comprobante.formaDePago = Comprobante40.FormaPago.ToString();
                 Comprobante.subTotal = Comprobante40.SubTotal;
                 Comprobante.total = Comprobante40.Total;
-                Comprobante.Conceptos = new List<CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto>();
+                Comprobante.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto>();
                 foreach (CFDlibSerializer.Entities.Cfd40.ComprobanteConcepto Concepto in Comprobante40.Conceptos)
                 {
-                    CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto Concepto32 = new CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto();
+                    LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto Concepto32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto();
                     Concepto32.cantidad = Concepto.Cantidad;
                     Concepto32.descripcion = Concepto.Descripcion;
                     Concepto32.importe = Concepto.Importe;

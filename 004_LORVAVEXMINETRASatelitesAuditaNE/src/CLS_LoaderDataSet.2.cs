@@ -1,5 +1,5 @@
 using DevExpress.XtraEditors;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using System;
 using System.Data;
 using System.Xml;
@@ -12,7 +12,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Builds the gMaestra row for a 3.2 invoice and returns its one-based number, which the
         /// later loads use as IdMaestra.
         /// </summary>
-        private int Load_gMaestra_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, DataSet dataSetXml,string xmlcadena)
+        private int Load_gMaestra_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, DataSet dataSetXml,string xmlcadena)
         {
             try 	
 	        {	
@@ -69,7 +69,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 // match, Iva is stored as 0.
                 if (Comprobante32.Impuestos.Traslados.Count > 0)
                 {
-                    foreach (CFDlibSerializer.Entities.Cfd32.ComprobanteImpuestosTraslado impt in Comprobante32.Impuestos.Traslados)
+                    foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado impt in Comprobante32.Impuestos.Traslados)
                         if (impt.impuesto.ToString() == "002")
                             iva +=  Convert.ToDouble(impt.importe);
                 }
@@ -129,7 +129,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             }
         }
 
-        private void Load_ImpuestoISH_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32)
+        private void Load_ImpuestoISH_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32)
         {
             try 	
 	        {	
@@ -210,7 +210,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Builds the 3.2 header row linked to the master row and returns its one-based number for
         /// the line items.
         /// </summary>
-        private int Load_gComprobanteEnc_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, DataSet dataSetXml, int IdMaestra)
+        private int Load_gComprobanteEnc_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, DataSet dataSetXml, int IdMaestra)
         {
 
             try 	
@@ -297,11 +297,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 	        }
         }
 
-        private void Load_gComprobanteDet_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, int IdComprobante)
+        private void Load_gComprobanteDet_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, int IdComprobante)
         {
             try 	
 	        {	
-                foreach (CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto cptc in Comprobante32.Conceptos)
+                foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto cptc in Comprobante32.Conceptos)
                 {
                     Guid gConceptoId = Guid.NewGuid();
                     int num_doc;
@@ -356,11 +356,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 	        }     
         }
 
-        private void Load_ImpuestosTraslados_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, int IdMaestra)
+        private void Load_ImpuestosTraslados_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, int IdMaestra)
         {
             try 	
 	        {	
-                foreach (CFDlibSerializer.Entities.Cfd32.ComprobanteImpuestosTraslado imptsl in Comprobante32.Impuestos.Traslados)
+                foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado imptsl in Comprobante32.Impuestos.Traslados)
                 {
                     int num_doc;
 
@@ -398,7 +398,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 	        }     
         }
 
-        private void Load_ImpuestosRetenciones_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, int IdMaestra)
+        private void Load_ImpuestosRetenciones_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, int IdMaestra)
         {
             try 	
 	        {	
@@ -406,7 +406,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 
                 num_docp = data.Tables["gMaestra"].Rows.Count;
 
-                foreach (CFDlibSerializer.Entities.Cfd32.ComprobanteImpuestosRetencion impr in Comprobante32.Impuestos.Retenciones)
+                foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosRetencion impr in Comprobante32.Impuestos.Retenciones)
                 {
                      
 
@@ -440,7 +440,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 	        }     
         }
 
-        private void LoadImpuestos32(CFDlibSerializer.Entities.Cfd32.Comprobante cfdi32, int IdMaestra)
+        private void LoadImpuestos32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante cfdi32, int IdMaestra)
         {
             try
             {
@@ -457,7 +457,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 
         private void Load_gMaestra_33All(
         System.Data.DataSet dataSetXml,
-        CFDlibSerializer.Entities.Cfd33.Comprobante cfdi33,
+        LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante cfdi33,
         string xmlcadena,
         string xmlPath)
         {
@@ -515,7 +515,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 errorStep = 10;
                 // The two nulls select the 3.3 invoice for the payroll load. Both ids are passed
                 // so that receipts link to the master row and the header.
-                Load_gRecibos_32_33_40(xmlPath, (CFDlibSerializer.Entities.Cfd32.Comprobante)null, cfdi33, (CFDlibSerializer.Entities.Cfd40.Comprobante)null, id_maestra_enc, IdComprobante, dataSetXml);
+                Load_gRecibos_32_33_40(xmlPath, (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante)null, cfdi33, (CFDlibSerializer.Entities.Cfd40.Comprobante)null, id_maestra_enc, IdComprobante, dataSetXml);
 
                 // 12. Catalogos
                 errorStep = 11;

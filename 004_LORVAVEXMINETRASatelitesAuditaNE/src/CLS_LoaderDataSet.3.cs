@@ -5,9 +5,7 @@ using System.Linq;
 using System.Xml;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion {
-    public class CLS_LoaderDataSet {
-        private DataSet data;
-        public string XmlContent { get; set; }
+    public partial class CLS_LoaderDataSet {
 
         /// <summary>
         /// Removes one document's rows from the dataset in stages. LevelOfRemove is a cumulative

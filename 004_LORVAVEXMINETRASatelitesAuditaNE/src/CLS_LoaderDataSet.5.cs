@@ -1,11 +1,10 @@
 using System;
 using System.Xml;
-using CFDlibSerializer.Entities.Cfd33;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using System.Data;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessObjects;
 using System.Linq;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
@@ -16,8 +15,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Must already hold the gMaestra, gComprobanteENC, gComprobanteDET, ImpuestosTraslados,
         /// ImpuestosRetenciones and ImpuestoProducto tables. Every loader indexes them by name.
         /// </summary>
-        private DataSet data;
-        public CLS_LoaderSettings LoaderSettings { get; set; }
         #endregion
         #region 3.3
         /// <summary>

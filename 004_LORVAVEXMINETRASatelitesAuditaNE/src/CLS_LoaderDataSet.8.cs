@@ -1,22 +1,16 @@
 using System;
 using System.Linq;
 using System.Data;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using CFDlibSerializer.Entities.Cfd40;
 using CFDLib.Entities;
-using CFDlibSerializer.Entities.Cfd32;
-using CFDlibSerializer.Entities.Cfd33;
-using CFDlibSerializer.Entities.Comercioexterior11;
-using LORVAVEX.MINETRA.CORE.BAL;
-using LORVAVEX.MINETRA.CORE.BAL.TablasSistema;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using System.Xml.Serialization;
 using CFDLib.Entities.Complementos.Nomina12;
-using CFDLib.Entities.Complementos.Pagos10;
-using LORVAVEX.MINETRA.LOGIC.SAT.CLS_SatFacturaElectronica;
 using System.Windows.Forms;
 using DevExpress.XtraEditors;
 using CFDlibSerializer;
-using LORVAVEX.MINETRA.LOGIC;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
@@ -447,7 +441,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Fills eClient from the 3.2 receptor only when origen is exactly "Clientes". Any other
         /// value, including another casing, writes nothing.
         /// </summary>
-        private void Load_eClient_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, string origen)
+        private void Load_eClient_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, string origen)
         {
             try
             {
@@ -484,7 +478,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// <summary>
         /// Same rule with "Proveedores", taking the issuer and its DomicilioFiscal instead.
         /// </summary>
-        private void Load_eSupplier_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, string origen)
+        private void Load_eSupplier_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, string origen)
         {
             try
             {
@@ -520,7 +514,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// employee data from the payroll receptor. When the payroll receptor is absent, those
         /// columns keep their defaults.
         /// </summary>
-        private void Load_eEmployee_32(DataSet Ds, CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, string origen)
+        private void Load_eEmployee_32(DataSet Ds, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, string origen)
         {
             try
             {
@@ -574,13 +568,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Writes one eProduct row per concepto without deduplication. A product billed on several
         /// invoices, or twice on one, appears once per occurrence.
         /// </summary>
-        private void Load_eProduct_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, string origen)
+        private void Load_eProduct_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, string origen)
         {
             try
             {
                 if (origen == "Clientes")
                 {
-                    foreach (CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto item in Comprobante32.Conceptos)
+                    foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto item in Comprobante32.Conceptos)
                     {
                         DataRow newRow = dataAditionals.Tables["eProduct"].NewRow();
                         // Blank or whitespace-only identifiers all share the key "Sin Clasificar".
@@ -604,13 +598,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Works like eProduct but for "Proveedores", and records the issuer's RFC and name on each
         /// row.
         /// </summary>
-        private void Load_eProductSupplier_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, string origen)
+        private void Load_eProductSupplier_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, string origen)
         {
             try
             {
                 if (origen == "Proveedores")
                 {
-                    foreach (CFDlibSerializer.Entities.Cfd32.ComprobanteConcepto item in Comprobante32.Conceptos)
+                    foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto item in Comprobante32.Conceptos)
                     {
                         DataRow newRow = dataAditionals.Tables["eProductSupplier"].NewRow();
                         newRow["Clave"] = !string.IsNullOrWhiteSpace(item.noIdentificacion) ? item.noIdentificacion.Trim() : "Sin Clasificar";// Clave del Producto
@@ -630,7 +624,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             }
         }
 
-        private void Load_eEmployeeConcept_32(DataSet Ds, CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, string origen)
+        private void Load_eEmployeeConcept_32(DataSet Ds, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, string origen)
         {
             try
             {
@@ -718,7 +712,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// For 3.3 clients only identity, UsoCFDI, NumRegIdTrib and ResidenciaFiscal are read; no
         /// address columns are filled.
         /// </summary>
-        private void Load_eClient_33(CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33, string origen)
+        private void Load_eClient_33(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33, string origen)
         {
             try
             {
@@ -744,7 +738,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// <summary>
         /// For 3.3 suppliers the name fills both name columns as in 3.2, and no address is read.
         /// </summary>
-        private void Load_eSupplier_33(CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33, string origen)
+        private void Load_eSupplier_33(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33, string origen)
         {
             try
             {

@@ -1,14 +1,4 @@
 using CFDLib.Entities.Complementos.Nomina12;
-using MinetraData.DataAccessLayer.LORVAVEX.MINETRA.ORACLE;
-using MinetraLogic.BusinessLayer.LORVAVEX.MINETRA.AccountsPayable;
-using MinetraLogic.BusinessLayer.LORVAVEX.MINETRA.AccountsReceivable;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SAT_Descarga;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SAT_WebServices;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Utils;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Utils;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.XML;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataAccessLayer.ORACLE;
-using NEvrera.BusinessLayer.EVRERA;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -28,7 +18,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// the invoice carries no payroll complement. Employees are not deduplicated across
         /// invoices.
         /// </summary>
-        private void Load_eEmployee_33(DataSet Ds, CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33, String origen)
+        private void Load_eEmployee_33(DataSet Ds, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33, String origen)
         {
             try
             {
@@ -83,13 +73,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// <summary>
         /// Adds one eProduct row per invoice concept, only when origen is "Clientes".
         /// </summary>
-        private void Load_eProduct_33(CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33, String origen)
+        private void Load_eProduct_33(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33, String origen)
         {
             try
             {
                 if (origen == "Clientes")
                 {
-                    foreach (CFDlibSerializer.Entities.Cfd33.ComprobanteConcepto Concepto33 in Comprobante33.Conceptos)
+                    foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto Concepto33 in Comprobante33.Conceptos)
                     {
                         DataRow newRow = dataAditionals.Tables["eProduct"].NewRow();
 
@@ -116,13 +106,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Adds one eProductSupplier row per invoice concept, only when origen is "Proveedores",
         /// tagged with the issuer's RFC and name.
         /// </summary>
-        private void Load_eProductSupplier_33(CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33, String origen)
+        private void Load_eProductSupplier_33(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33, String origen)
         {
             try
             {
                 if (origen == "Proveedores")
                 {
-                    foreach (CFDlibSerializer.Entities.Cfd33.ComprobanteConcepto Concepto33 in Comprobante33.Conceptos)
+                    foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto Concepto33 in Comprobante33.Conceptos)
                     {
                         DataRow newRow = dataAditionals.Tables["eProductSupplier"].NewRow();
 
@@ -148,7 +138,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Fills the payroll concept catalog from a version 3.3 invoice. A missing payroll
         /// complement or empty lists add nothing.
         /// </summary>
-        private void Load_eEmployeeConcept_33(DataSet Ds, CFDlibSerializer.Entities.Cfd33.Comprobante Comprobante33, String origen)
+        private void Load_eEmployeeConcept_33(DataSet Ds, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante Comprobante33, String origen)
         {
             try
             {
@@ -535,7 +525,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// order. Every row also carries the invoice header, the employee data and the receipt
         /// totals from FillRowInfo.
         /// </summary>
-        public List<DataTable> GetNominaBookDataSet_List(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante, String UUID)
+        public List<DataTable> GetNominaBookDataSet_List(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante, String UUID)
         {
             List<DataTable> listaTablas = new List<DataTable>();
 
@@ -657,7 +647,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Fills the columns shared by every movement row of a receipt and returns the same row it
         /// was given. Columns specific to a movement are left to the caller.
         /// </summary>
-        private DataRow FillRowInfo(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante, CFDLib.Entities.NominaEntity Nomina, DataRow Row, String UUID)
+        private DataRow FillRowInfo(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante, CFDLib.Entities.NominaEntity Nomina, DataRow Row, String UUID)
         {
             Double TotalExcentoPercepciones = 0;
             Double TotalGravadoPercepciones = 0;

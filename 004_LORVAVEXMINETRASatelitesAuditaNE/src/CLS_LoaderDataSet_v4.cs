@@ -5,13 +5,9 @@ using System.Data.SqlClient;
 using System.Xml;
 using System.Xml.Linq;
 using Ionic.Zip;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.EVRERA;
-using LORVAVEX.EVRERA.ERROR;
-using LORVAVEX.EVRERA.DATOS;
-using LORVAVEX.EVRERA.DATOS.SQL;
 using CFDlibSerializer;
-using SatBoveda.CFDv3;
 using System.Security.Cryptography;
 using System.Drawing.Printing;
 using System.Web;
@@ -26,7 +22,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// last row, because both OperacionId and the summary fields below use that last row. Only
         /// the first matching add-on element is read, because of the break after the payment loop.
         /// </summary>
-        private void Load_ComplementosPagos_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32) {
+        private void Load_ComplementosPagos_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32) {
             try {
                 // Complemento itself is dereferenced without a check, so callers must pass an
                 // invoice whose Complemento is not null. A null or empty Any list leaves every
@@ -364,7 +360,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// linked to the caller's IdMaestra, plus one ComercioExteriorMercancia row per good and
         /// one MercanciaDescripcionEspecifica row per specific description.
         /// </summary>
-        private void Load_ComplementosComercioExterior_32(CFDlibSerializer.Entities.Cfd32.Comprobante Comprobante32, int IdMaestra) {
+        private void Load_ComplementosComercioExterior_32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante Comprobante32, int IdMaestra) {
             try {
                 // As in the payment loader, Complemento must not be null. A null or empty Any list
                 // loads nothing.
