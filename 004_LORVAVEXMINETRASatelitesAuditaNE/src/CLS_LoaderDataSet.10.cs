@@ -1,10 +1,7 @@
 using CFDLib.Entities;
 using Nomina12 = CFDLib.Entities.Complementos.Nomina12;
-using CFDlibSerializer.Entities.Cfd32;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
 using DevExpress.XtraEditors;
-using LORVAVEX.MINETRA.Core.BusinessLayer.AuditoriaEventos;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CHILKAT_ASP_ZIP;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.GeneralAssemblyInfo;
 using LORVAVEX.EVRERA;
 using Org.BouncyCastle.Bcpg;
 using System;
@@ -658,7 +655,7 @@ public partial class CLS_LoaderDataSet
                 Row["Departamento"] = Nomina.Receptor.Departamento == null ? DBNull.Value.ToString() : Nomina.Receptor.Departamento;
                 // Only Puesto goes through Funciones.sqlEscape. The other text columns are stored
                 // as read.
-                Row["Puesto"] = Nomina.Receptor.Puesto == null ? DBNull.Value.ToString() : Funciones.sqlEscape(Nomina.Receptor.Puesto);
+                Row["Puesto"] = Nomina.Receptor.Puesto == null ? DBNull.Value.ToString() : LORVAVEX.EVRERA.Funciones.sqlEscape(Nomina.Receptor.Puesto);
                 Row["RiesgoPuesto"] = Nomina.Receptor.RiesgoPuesto == null ? DBNull.Value.ToString() : Nomina.Receptor.RiesgoPuesto;
                 Row["PeriodicidadPago"] = Nomina.Receptor.PeriodicidadPago == null ? DBNull.Value.ToString() : Nomina.Receptor.PeriodicidadPago;
                 Row["Banco"] = Nomina.Receptor.Banco == null ? DBNull.Value.ToString() : Nomina.Receptor.Banco;

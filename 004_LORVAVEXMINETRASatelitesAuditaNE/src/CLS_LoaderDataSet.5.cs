@@ -304,7 +304,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 
                     foreach (ComprobanteConceptoImpuestosTraslado traslado in Concepto.Impuestos.Traslados)
                     {
-                        if (traslado.Impuesto == "002")//002: Si es iva
+                        if (traslado.Impuesto == 002)//002: Si es iva
                             Iva += System.Convert.ToDouble(traslado.Importe);
                     }
                     // A VAT total of exactly 0 is stored as null, not 0. A line with only a
@@ -316,7 +316,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     double Ieps = 0;
                     foreach (ComprobanteConceptoImpuestosTraslado traslado in Concepto.Impuestos.Traslados)
                     {
-                        if (traslado.Impuesto == "003")//003: Si es IEPS
+                        if (traslado.Impuesto == 003)//003: Si es IEPS
                             Ieps += System.Convert.ToDouble(traslado.Importe);
                     }
                     // IEPS follows the same rule: a sum of exactly 0 is stored as null.

@@ -3,7 +3,6 @@ using System.Linq;
 using System.Data;
 using static LORVAVEX.EVRERA.GLOBAL;
 using CFDlibSerializer.Entities.Cfd40;
-using CFDLib.Entities;
 using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2;
 using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using System.Xml.Serialization;

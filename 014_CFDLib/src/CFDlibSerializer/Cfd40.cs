@@ -171,6 +171,7 @@ namespace CFDlibSerializer.Entities.Cfd40
         [XmlAttribute]
         public string Rfc { get; set; }
         [XmlAttribute] public string Nombre { get; set; }
+        [XmlAttribute] public string RegimenFiscal { get; set; }
         [XmlAttribute] public string FacAtrAdquirente { get; set; }
     }
 

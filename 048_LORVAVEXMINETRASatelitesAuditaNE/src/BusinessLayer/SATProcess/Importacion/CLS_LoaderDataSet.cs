@@ -3,8 +3,8 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using System.Xml;
-using CFDlibSerializer.Entities.Cfd33;
-using LORVAVEX.EVRERA.GLOBAL;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion {
     public partial class CLS_LoaderDataSet {
@@ -269,7 +269,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 checkFormato = 7;
                 CargarComplementosComercioExterior40(cfdi40, IdMaestra);
                 checkFormato = 8;
-                Load_EstadoDeCuentaCombustible_33_40(IdMaestra);
+                Load_EstadoDeCuentaCombustible_33_40(xmlcadena, IdMaestra);
                 checkFormato = 9;
                 Load_ComplementosPagos40(cfdi40, IdMaestra, cve_enc_ComprobanteEnc);
                 checkFormato = 10;
