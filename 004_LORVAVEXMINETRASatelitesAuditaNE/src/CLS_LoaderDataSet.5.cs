@@ -1,11 +1,10 @@
 using System;
 using System.Xml;
-using CFDlibSerializer.Entities.Cfd33;
+using LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3;
 using System.Data;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
-using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessObjects;
 using System.Linq;
-using LORVAVEX.EVRERA.GLOBAL;
+using static LORVAVEX.EVRERA.GLOBAL;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion
 {
@@ -16,8 +15,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Must already hold the gMaestra, gComprobanteENC, gComprobanteDET, ImpuestosTraslados,
         /// ImpuestosRetenciones and ImpuestoProducto tables. Every loader indexes them by name.
         /// </summary>
-        private DataSet data;
-        public CLS_LoaderSettings LoaderSettings { get; set; }
         #endregion
         #region 3.3
         /// <summary>
@@ -307,7 +304,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 
                     foreach (ComprobanteConceptoImpuestosTraslado traslado in Concepto.Impuestos.Traslados)
                     {
-                        if (traslado.Impuesto == "002")//002: Si es iva
+                        if (traslado.Impuesto == 002)//002: Si es iva
                             Iva += System.Convert.ToDouble(traslado.Importe);
                     }
                     // A VAT total of exactly 0 is stored as null, not 0. A line with only a
@@ -319,7 +316,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     double Ieps = 0;
                     foreach (ComprobanteConceptoImpuestosTraslado traslado in Concepto.Impuestos.Traslados)
                     {
-                        if (traslado.Impuesto == "003")//003: Si es IEPS
+                        if (traslado.Impuesto == 003)//003: Si es IEPS
                             Ieps += System.Convert.ToDouble(traslado.Importe);
                     }
                     // IEPS follows the same rule: a sum of exactly 0 is stored as null.
