@@ -48,4 +48,30 @@ Public Class ProgramTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub The_cancellations_main_window_opens_from_its_option()
+        Using StandIn As New SqlServerStandIn()
+            Try
+                CancellationTests.CheckProject(StandIn)
+                WriteConfig(StandIn, Application.StartupPath)
+                Dim Opened As New List(Of String)
+                Using Closer As New DialogCloser(), Ticker As New Windows.Forms.Timer() With {.Interval = 500}
+                    ' the window, once shown, is read and closed: its option's run ends
+                    AddHandler Ticker.Tick, Sub()
+                                                For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) Not f.Modal AndAlso f.Visible).ToList()
+                                                    Opened.Add(Window.GetType().Name)
+                                                    Window.Close()
+                                                Next
+                                            End Sub
+                    Ticker.Start()
+                    LORVAVEX.MINETRA.Program.Main({"admin", "admin", "PC_CANCELACION_PRINCIPAL"})
+                End Using
+                Assert.Contains("CancelationMainForm", Opened)
+            Finally
+                LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
+                LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
+            End Try
+        End Using
+    End Sub
+
 End Class
