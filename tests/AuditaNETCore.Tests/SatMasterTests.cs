@@ -1,0 +1,80 @@
+using NorlaTix.Tests;
+using System;
+using System.Data;
+using System.IO;
+using LORVAVEX.EVRERA;
+using LORVAVEX.EVRERA.BusinessLayer;
+using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
+using Xunit;
+
+namespace AuditaNETCore.Tests
+{
+    /// <summary>
+    /// The master of the CFDI downloaded from the SAT (book gMaestraSAT) read through its data class on the SQL Server
+    /// stand-in: the records of a date range, and the vouchers' report procedure that the installer writes.
+    /// </summary>
+    public class SatMasterTests : IDisposable
+    {
+        private readonly SqlServerStandIn standIn = new SqlServerStandIn();
+        private readonly string cs;
+
+        public SatMasterTests()
+        {
+            cs = standIn.ConnectionString("System");
+            var config = new CLS_Config99("Lorvavex", Path.GetTempPath());
+            config.SystemConnectionString = cs;
+            GLOBAL.CONFIG = config;
+            // the SAT master's header table with the columns the jobs read, and the voucher book's tables in the catalogue
+            SqlHelper.ExecuteNonQuery("CREATE TABLE gMaestraSAT (Num_Doc INT, UUIDSAT NVARCHAR(50), SerieSAT NVARCHAR(20), FolioSAT NVARCHAR(20), " +
+                "FechaFacturacionSAT DATETIME, FechaTimbradoSAT DATETIME, OrigenSAT NVARCHAR(50), TipoComprobanteSAT NVARCHAR(5), RFCEmisorSAT NVARCHAR(20), " +
+                "RazonSocialEmisorSAT NVARCHAR(100), RFCReceptorSAT NVARCHAR(20), RazonSocialReceptorSAT NVARCHAR(100), SubtotalSAT FLOAT, IvaSAT FLOAT, " +
+                "TotalSAT FLOAT, CanceladoSAT BIT)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO gMaestraSAT VALUES (1, 'U-1', 'A', '1', '2024-01-10', '2024-01-10 09:00', 'Proveedores', 'I', 'AAA010101AAA', 'Uno', 'XAXX010101000', 'Yo', 100, 16, 116, 0)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO gMaestraSAT VALUES (2, 'U-2', 'A', '2', '2024-01-31', '2024-01-31 23:00', 'Proveedores', 'I', 'BBB010101BBB', 'Dos', 'XAXX010101000', 'Yo', 50, 8, 58, 1)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO gMaestraSAT VALUES (3, 'U-3', 'A', '3', '2024-02-01', '2024-02-01 08:00', 'Clientes', 'I', 'XAXX010101000', 'Yo', 'CCC010101CCC', 'Tres', 10, 1.6, 11.6, 0)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName, DetailTableName) VALUES ('gComprobanteSATENC', 0, 'SatEnc', 'SatDet')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SatEnc (Num_Doc INT, IdgMaestraSAT INT)", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SatDet (Num_Doc INT, DescripcionSAT NVARCHAR(100), ImporteSAT FLOAT)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO SatEnc VALUES (10, 1); INSERT INTO SatEnc VALUES (30, 3)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO SatDet VALUES (10, 'Tornillos', 60); INSERT INTO SatDet VALUES (10, 'Tuercas', 40); INSERT INTO SatDet VALUES (30, 'Servicio', 10)", cs);
+        }
+
+        public void Dispose()
+        {
+            GLOBAL.CONFIG = null;
+            standIn.Dispose();
+        }
+
+        [Fact]
+        public void TheRecordsOfADateRangeLeaveTheCancelledOutUnlessAsked()
+        {
+            var dal = new CLS_gMaestraSAT_DAL { ConnectionString = cs };
+            DataTable live = dal.GetRangofechas("2024-01-01", "2024-01-31", false, "'Proveedores'");
+            Assert.Equal(new[] { "U-1" }, Uuids(live));
+            DataTable all = dal.GetRangofechas("2024-01-01", "2024-01-31", true, "'Proveedores'");
+            Assert.Equal(new[] { "U-1", "U-2" }, Uuids(all));
+            Assert.Equal(new[] { "U-1", "U-2", "U-3" }, Uuids(dal.GetRangofechas("2024-01-01", "2024-02-01", true, "")));
+        }
+
+        [Fact]
+        public void TheVouchersReportGivesTheHeadersAndTheirLines()
+        {
+            var dal = new CLS_gMaestraSAT_DAL { ConnectionString = cs };
+            dal.VerifyStoredProcedureComprobantesSAT();
+            dal.VerifyStoredProcedureComprobantesSAT(); // written again over the existing procedures
+            DataSet report = dal.ObtenerComprobantesSAT(new DateTime(2024, 1, 1), new DateTime(2024, 1, 31), "Proveedores", "Timbrado", "", "");
+            Assert.Equal(new[] { "U-1", "U-2" }, Uuids(report.Tables[0]));
+            Assert.Equal(2, report.Tables[0].Rows[0].GetChildRows("Conceptos").Length);
+            Assert.Equal(new[] { "U-1" }, Uuids(dal.ObtenerComprobantesSAT(new DateTime(2024, 1, 1), new DateTime(2024, 2, 28), "", "Timbrado", "", "AAA010101AAA").Tables[0]));
+        }
+
+        private static string[] Uuids(DataTable table)
+        {
+            var result = new string[table.Rows.Count];
+            for (int i = 0; i < result.Length; i++) result[i] = table.Rows[i]["UUIDSAT"].ToString();
+            Array.Sort(result);
+            return result;
+        }
+    }
+}
