@@ -69,6 +69,24 @@ namespace AuditaNETCore.Tests
             Assert.Equal(new[] { "U-1" }, Uuids(dal.ObtenerComprobantesSAT(new DateTime(2024, 1, 1), new DateTime(2024, 2, 28), "", "Timbrado", "", "AAA010101AAA").Tables[0]));
         }
 
+        [Fact]
+        public void ThePaymentsReportGivesThePaymentsAndTheInvoicesTheySettle()
+        {
+            SqlHelper.ExecuteNonQuery("INSERT INTO gMaestraSAT VALUES (4, 'P-4', 'P', '4', '2024-01-20', '2024-01-20 10:00', 'Proveedores', 'P', 'AAA010101AAA', 'Uno', 'XAXX010101000', 'Yo', 0, 0, 0, 0)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('ComplementosPagosPagoSAT', 0, 'SatPago')", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('ComplementosPagosDoctoRelacionadoSAT', 0, 'SatDocto')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SatPago (Num_Doc INT, OperacionIdSAT INT, MontoSAT FLOAT)", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SatDocto (Num_Doc INT, OperacionIdSAT INT, IdDocumentoSAT NVARCHAR(50), ImpPagadoSAT FLOAT)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO SatPago VALUES (40, 4, 116); INSERT INTO SatDocto VALUES (41, 40, 'U-1', 116)", cs);
+            var dal = new CLS_gMaestraSAT_DAL { ConnectionString = cs };
+            dal.VerifyStoredProcedureComprobantesSAT();
+            DataSet report = dal.ObtenerComplementosPagoSAT(new DateTime(2024, 1, 1), new DateTime(2024, 1, 31), "Proveedores", "Timbrado", "", "");
+            Assert.Equal(new[] { "P-4" }, Uuids(report.Tables[0]));
+            DataRow[] settled = report.Tables[0].Rows[0].GetChildRows("Impuestos");
+            Assert.Equal("U-1", Assert.Single(settled)["IdDocumentoSAT"]);
+            Assert.Single(dal.ObtenerComplementosPagoSAT(new DateTime(2024, 2, 1), new DateTime(2024, 2, 28), "", "Timbrado", "", "").Tables);
+        }
+
         private static string[] Uuids(DataTable table)
         {
             var result = new string[table.Rows.Count];
