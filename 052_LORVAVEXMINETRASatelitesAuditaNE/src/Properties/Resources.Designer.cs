@@ -634,64 +634,24 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ((System.Drawing.Bitmap)(ResourceManager.GetObject("auditanetICON", resourceCulture)));
             }
         }
-        internal static string sp_AuditaNet_ComprobantesSAT {
-            get {
-                return ResourceManager.GetString("sp_AuditaNet_ComprobantesSAT", resourceCulture);
-            }
-        }
+        internal static string sp_AuditaNet_ComprobantesSAT { get { return ResourceManager.GetString("sp_AuditaNet_ComprobantesSAT", resourceCulture); } }
 
-        internal static string sp_AuditaNet_ComplementosPagoSAT {
-            get {
-                return ResourceManager.GetString("sp_AuditaNet_ComplementosPagoSAT", resourceCulture);
-            }
-        }
+        internal static string sp_AuditaNet_ComplementosPagoSAT { get { return ResourceManager.GetString("sp_AuditaNet_ComplementosPagoSAT", resourceCulture); } }
 
-        internal static string usp_RPT_AUDITANET_RANGOFECHA {
-            get {
-                return ResourceManager.GetString("usp_RPT_AUDITANET_RANGOFECHA", resourceCulture);
-            }
-        }
+        internal static string usp_RPT_AUDITANET_RANGOFECHA { get { return ResourceManager.GetString("usp_RPT_AUDITANET_RANGOFECHA", resourceCulture); } }
 
-        internal static string scr_CorreccionPagosId {
-            get {
-                return ResourceManager.GetString("scr_CorreccionPagosId", resourceCulture);
-            }
-        }
+        internal static string scr_CorreccionPagosId { get { return ResourceManager.GetString("scr_CorreccionPagosId", resourceCulture); } }
 
-        internal static string scr_ComprobantesAuditaNet_Cancelaciones {
-            get {
-                return ResourceManager.GetString("scr_ComprobantesAuditaNet_Cancelaciones", resourceCulture);
-            }
-        }
+        internal static string scr_ComprobantesAuditaNet_Cancelaciones { get { return ResourceManager.GetString("scr_ComprobantesAuditaNet_Cancelaciones", resourceCulture); } }
 
-        internal static string scr_ComprobantesGuardata_Cancelaciones {
-            get {
-                return ResourceManager.GetString("scr_ComprobantesGuardata_Cancelaciones", resourceCulture);
-            }
-        }
+        internal static string scr_ComprobantesGuardata_Cancelaciones { get { return ResourceManager.GetString("scr_ComprobantesGuardata_Cancelaciones", resourceCulture); } }
 
-        internal static string scr_PagosAuditaNet_Cancelaciones {
-            get {
-                return ResourceManager.GetString("scr_PagosAuditaNet_Cancelaciones", resourceCulture);
-            }
-        }
+        internal static string scr_PagosAuditaNet_Cancelaciones { get { return ResourceManager.GetString("scr_PagosAuditaNet_Cancelaciones", resourceCulture); } }
 
-        internal static string scr_PagosGuardata_Cancelaciones {
-            get {
-                return ResourceManager.GetString("scr_PagosGuardata_Cancelaciones", resourceCulture);
-            }
-        }
+        internal static string scr_PagosGuardata_Cancelaciones { get { return ResourceManager.GetString("scr_PagosGuardata_Cancelaciones", resourceCulture); } }
 
-        internal static string scr_NotasCreditoAuditaNet_Cancelaciones {
-            get {
-                return ResourceManager.GetString("scr_NotasCreditoAuditaNet_Cancelaciones", resourceCulture);
-            }
-        }
+        internal static string scr_NotasCreditoAuditaNet_Cancelaciones { get { return ResourceManager.GetString("scr_NotasCreditoAuditaNet_Cancelaciones", resourceCulture); } }
 
-        internal static string scr_NotasCreditoGuardata_Cancelaciones {
-            get {
-                return ResourceManager.GetString("scr_NotasCreditoGuardata_Cancelaciones", resourceCulture);
-            }
-        }
+        internal static string scr_NotasCreditoGuardata_Cancelaciones { get { return ResourceManager.GetString("scr_NotasCreditoGuardata_Cancelaciones", resourceCulture); } }
     }
 }
