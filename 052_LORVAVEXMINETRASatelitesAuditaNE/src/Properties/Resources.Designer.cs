@@ -634,5 +634,35 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ((System.Drawing.Bitmap)(ResourceManager.GetObject("auditanetICON", resourceCulture)));
             }
         }
+    
+        internal static string script_SATProcessTABLES {
+            get {
+                return ResourceManager.GetString("script_SATProcessTABLES", resourceCulture);
+            }
+        }
+    
+        internal static string script_CreateTablesLN {
+            get {
+                return ResourceManager.GetString("script_CreateTablesLN", resourceCulture);
+            }
+        }
+    
+        internal static string UpdateOrInsertLN {
+            get {
+                return ResourceManager.GetString("UpdateOrInsertLN", resourceCulture);
+            }
+        }
+    
+        internal static string fn_Articulo69_EstatusRFC {
+            get {
+                return ResourceManager.GetString("fn_Articulo69_EstatusRFC", resourceCulture);
+            }
+        }
+    
+        internal static string BodyListasNegrasResumen {
+            get {
+                return ResourceManager.GetString("BodyListasNegrasResumen", resourceCulture);
+            }
+        }
     }
 }

@@ -281,6 +281,8 @@ Public Class CLS_ServerZeroClient
         Name = 17
         LoadConfig = 18
         [Step] = 19
+        ' the service's status, as AuditaNETCore's service and its monitor ask it
+        StatusRequest = ESTATUS
     End Enum
 
     ''' <summary>

@@ -90,6 +90,9 @@ Namespace eBook.EntityObjects
             Hidden
             Imprimiendo
             Libro_Registrado
+            ' A book being created (the ERP payments' book) is an active one; one in design, a book in development.
+            [New] = Active
+            Disenio = Desarrollo
         End Enum
 
         Public Property Id As Integer

@@ -384,7 +384,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     ImportBAL.PathXMLs = FinalPathZip;
                     ImportBAL.ProgressImport = 0;
                     ImportBAL.WSSolicitudInfo = solicitudInfoSAT;
-                    ResultImportacion = ImportBAL.WS_ImportMultiEmpresa();
+                    ResultImportacion = ImportBAL.WS_Import();
                 }
                 else
                 {

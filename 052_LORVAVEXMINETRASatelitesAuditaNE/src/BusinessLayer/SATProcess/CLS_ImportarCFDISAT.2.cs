@@ -417,7 +417,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                                 oMaestra = new CLS_gMaestraInfo();
                                 oMaestra.XML = BALIoXML.ReadTextFile(ArchivoAnalizar, null);
 
-                                CLS_gComprobanteInfo oComprobantegInfo = CLS_IoXMLBAL.CreategComprobanteObject(null, oMaestra);
+                                CLS_gComprobanteInfo oComprobantegInfo = CLS_IoXMLBAL.CreategComprobanteObject(null, oMaestra, 0);
 
                                 LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante oComprobanteXML33 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante();
                                 LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante oComprobanteXML32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
@@ -898,7 +898,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                                 if (!string.IsNullOrEmpty(oMaestra.XML))
                                 {
                                     if (UtilImport.ImportClient || UtilImport.ImportProduct || UtilImport.ImportSupplier || UtilImport.ImportSupplierProduct || UtilImport.ImportEmployee || UtilImport.ImportEmployeeConcept)
-                                        UtilImport.ReadXML(oMaestra.XML);
+                                        UtilImport.ReadXML(oMaestra.XML, 0);
                                 }
 
                                 #endregion

@@ -68,7 +68,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 CLS_CompaniaBAL compBAL = new CLS_CompaniaBAL();
                 CLS_CompaniaInfo watchmeInfo = compBAL.GetCompaniaInfo();//Obtener la información de la empresa
 
-                ConfGeneralInfo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.ConfGeneralBAL.GetGeneralConfigInfo();
+                ConfGeneralInfo = ConfGeneralBAL.GetGeneralConfigInfo();
                 List<CLS_AgrupacionesInfo> AgrupacionesList = (new CLS_AgrupacionesSAT_BAL().GetAgreupacionesDefault());
                 List<CLS_CompConInfo> CompanyList = (new CLS_ComConBAL().GetEntityObjects());
 
@@ -291,7 +291,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                     UUIDProcessed = new List<string>();
                     UUIDImportError = new List<string>();
                     MssgGeneral = "Leyendo los XMLs descargados...";
-                    ConfGeneralInfo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.ConfGeneralBAL.GetGeneralConfigInfo();
+                    ConfGeneralInfo = ConfGeneralBAL.GetGeneralConfigInfo();
                     foreach (string fileItem in fileProcessItem)
                     {
                         int idMaestra = 0;

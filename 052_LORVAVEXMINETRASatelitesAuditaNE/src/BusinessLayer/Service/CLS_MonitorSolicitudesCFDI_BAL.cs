@@ -37,7 +37,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             {
                 Log("Monitor de solicitudes iniciado.");
                 String[] Args = new string[] { CLS_Service_BAL.UserLogin, CLS_Service_BAL.UserPassword, "." };
-                string result = new CLS_Execute().Login(Args, AppDomain.CurrentDomain.BaseDirectory);
+                string result = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(Args, AppDomain.CurrentDomain.BaseDirectory);
                 if (!string.IsNullOrWhiteSpace(result))
                 {
                     throw new Exception($"Error al tratar de cargar la configuración de proyecto. Corrija y reinicie el servicio: {result}");

@@ -135,7 +135,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
         {
             try
             {
-                return new CLS_SupplierDAO().GetEntityObjects(); //5.1.0.20
+                return new CLS_SupplierDAL().GetAll(); //5.1.0.20
             }
             catch (Exception e)
             {
@@ -1370,7 +1370,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
         {
             try
             {
-                return new CLS_ClientDAL().GetClients(); //5.1.0.20
+                return new CLS_ClientDAL().GetAll(); //5.1.0.20
 
             }
             catch (Exception e)

@@ -109,8 +109,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
         {
             try
             {
-                CLS_SupplierDAO suppliersDAO = new CLS_SupplierDAO();
-                return suppliersDAO.GetEntityObjects();
+                CLS_SupplierDAL suppliersDAO = new CLS_SupplierDAL();
+                return suppliersDAO.GetAll();
             }
             catch (Exception ex)
             {
@@ -1262,7 +1262,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
             try
             {
                 CLS_ClientDAL clientDAO = new CLS_ClientDAL();
-                return clientDAO.GetClients();
+                return clientDAO.GetAll();
             }
             catch (Exception ex)
             {
