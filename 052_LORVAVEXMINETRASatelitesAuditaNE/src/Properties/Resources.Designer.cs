@@ -664,5 +664,77 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ResourceManager.GetString("BodyListasNegrasResumen", resourceCulture);
             }
         }
+    
+        internal static string usp_RPT_PAGOS_ERP {
+            get {
+                return ResourceManager.GetString("usp_RPT_PAGOS_ERP", resourceCulture);
+            }
+        }
+    
+        internal static string sp_PAGOSERP_CONCILIAR {
+            get {
+                return ResourceManager.GetString("sp_PAGOSERP_CONCILIAR", resourceCulture);
+            }
+        }
+    
+        internal static string usp_RPT_PAGOSERP_AUDITANET {
+            get {
+                return ResourceManager.GetString("usp_RPT_PAGOSERP_AUDITANET", resourceCulture);
+            }
+        }
+    
+        internal static string usp_RPT_PAGOSERP_NOEMITIDOS_AUDITANET {
+            get {
+                return ResourceManager.GetString("usp_RPT_PAGOSERP_NOEMITIDOS_AUDITANET", resourceCulture);
+            }
+        }
+    
+        internal static string usp_RPT_PAGOS_AUDITANET {
+            get {
+                return ResourceManager.GetString("usp_RPT_PAGOS_AUDITANET", resourceCulture);
+            }
+        }
+    
+        internal static string usp_RPT_REPORTERESUMIDOANUALPAGOS {
+            get {
+                return ResourceManager.GetString("usp_RPT_REPORTERESUMIDOANUALPAGOS", resourceCulture);
+            }
+        }
+    
+        internal static string usp_RPT_ERPPAGOSEJECUTIVO {
+            get {
+                return ResourceManager.GetString("usp_RPT_ERPPAGOSEJECUTIVO", resourceCulture);
+            }
+        }
+    
+        internal static string usp_RPT_FACTURAS_NOEMITIDOS_COMPLEMENTARIOS {
+            get {
+                return ResourceManager.GetString("usp_RPT_FACTURAS_NOEMITIDOS_COMPLEMENTARIOS", resourceCulture);
+            }
+        }
+    
+        internal static string usp_REPORTEPARCIALIDADESPAGOS {
+            get {
+                return ResourceManager.GetString("usp_REPORTEPARCIALIDADESPAGOS", resourceCulture);
+            }
+        }
+    
+        internal static string usp_CONCILIACIONMANUAL_GETPENDIENTES {
+            get {
+                return ResourceManager.GetString("usp_CONCILIACIONMANUAL_GETPENDIENTES", resourceCulture);
+            }
+        }
+    
+        internal static string usp_CONCILIACIONMANUAL_GETSUGERENCIAS {
+            get {
+                return ResourceManager.GetString("usp_CONCILIACIONMANUAL_GETSUGERENCIAS", resourceCulture);
+            }
+        }
+    
+        internal static string usp_CONCILIACIONMANUAL_MAKECONCILIACION {
+            get {
+                return ResourceManager.GetString("usp_CONCILIACIONMANUAL_MAKECONCILIACION", resourceCulture);
+            }
+        }
     }
 }

@@ -565,7 +565,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 string PagosERPHeaderTableName = this.MaestraDAL.GetHeaderTableName("PagosERP");
                 if (!String.IsNullOrEmpty(PagosERPHeaderTableName))
                 {
-                    string Query = string.Format("SELECT YEAR({1})AS ANIOPAGO, MONTH({2}) AS MESPAGO FROM {0} WHERE {3} = '{4}' GROUP BY YEAR({1}), MONTH({2}) ORDER BY YEAR({1}), MONTH({2})", PagosERPHeaderTableName, PagoERPElectronicInfo.Campo.FechaPago.ToString(),PagoERPElectronicInfo.Campo.FechaPago.ToString(), PagoERPElectronicInfo.Campo.OrigenComprobante.ToString(), EscapeSqlValue(Tipo));
+                    string Query = string.Format("SELECT YEAR({1})AS ANIOPAGO, MONTH({2}) AS MESPAGO FROM {0} WHERE {3} = '{4}' GROUP BY YEAR({1}), MONTH({2}) ORDER BY YEAR({1}), MONTH({2})", PagosERPHeaderTableName, EntityObjects.ERP.CLS_PagosERPInfo.FieldNames.FechaPago,EntityObjects.ERP.CLS_PagosERPInfo.FieldNames.FechaPago, EntityObjects.ERP.CLS_PagosERPInfo.FieldNames.OrigenComprobante, EscapeSqlValue(Tipo));
                     return SqlHelper.ExecuteDatatable(Query,this.ConnectionString);
                 }                
 

@@ -310,7 +310,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                         if (DateTime.TryParse(Row["FechaPago"].ToString(), out temporal))
                             EntityObject.FechaPago = temporal;
                         else
-                            EntityObject.FechaPago = null;
+                            EntityObject.FechaPago = default(DateTime);
                     }
                     if (Row["FormaPago"] != null) EntityObject.FormaPago = Row["FormaPago"].ToString();
                     if (Row["Moneda"] != null) EntityObject.Moneda = Row["Moneda"].ToString();
@@ -321,7 +321,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                         if (DateTime.TryParse(Row["FechaRegistro"].ToString(), out temporal))
                             EntityObject.FechaRegistro = temporal;
                         else
-                            EntityObject.FechaRegistro = null;
+                            EntityObject.FechaRegistro = default(DateTime);
                     }
                     if (Row["SerieFactura"] != null) EntityObject.SerieFactura = Row["SerieFactura"].ToString();
                     if (Row["FolioFactura"] != null) EntityObject.FolioFactura = Row["FolioFactura"].ToString();
@@ -331,7 +331,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                         if (DateTime.TryParse(Row["FechaFacturacion"].ToString(), out temporal))
                             EntityObject.FechaFacturacion = temporal;
                         else
-                            EntityObject.FechaFacturacion = null;
+                            EntityObject.FechaFacturacion = default(DateTime);
                     }
                     if (Row["MonedaDR"] != null) EntityObject.MonedaDR = Row["MonedaDR"].ToString();
                     if (Row["TipoCambioDR"] != null && !string.IsNullOrEmpty(Row["TipoCambioDR"].ToString())) EntityObject.TipoCambioDR = getNumeric(Row["TipoCambioDR"].ToString());
