@@ -340,8 +340,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         /// </summary>
         public List<CLS_ComercioExteriorInfo> GetComercioExterior(Comprobante Comprobante)
         {
-            CLS_Emisor Emisor = new CLS_Emisor();
-            CLS_Receptor Receptor = new CLS_Receptor();
+            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Emisor Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Emisor();
+            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Receptor Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Receptor();
             CLS_Destinatario Destinatario = new CLS_Destinatario();
             CLS_Propietario Propietario = new CLS_Propietario();
             CLS_ComercioExteriorInfo Comercio = new CLS_ComercioExteriorInfo();
@@ -354,8 +354,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 {
                     if (item.Name == "cce11:ComercioExterior")
                     {
-                        List<CLS_Mercancia> ListMerca = new List<CLS_Mercancia>();
-                        CLS_Mercancia Merca = new CLS_Mercancia();
+                        List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia> ListMerca = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia>();
+                        LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia Merca = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia();
 
                         CLS_DescripcionEspecifica DZE = new CLS_DescripcionEspecifica();
                         // para los atributos del comercio exterior
@@ -647,7 +647,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         {
                             // A new CLS_Mercancia is created for each goods element, so goods
                             // items do not share fields.
-                            Merca = new CLS_Mercancia();
+                            Merca = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia();
                             foreach (XmlAttribute mer in item9.Attributes)
                             {
                                 string mer2 = mer.Name.ToLower() ?? "";
@@ -941,7 +941,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         public bool CreateComprobantesImportadosIndex()
         {
 
-            PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(BuildQueryComprobantesImportadosIndex(), this.ConnectionString, 900);
+            PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(new LORVAVEX.MINETRA.Satelites.Facturak.Data.CLS_gMaestraDAL().BuildQueryComprobantesImportadosIndex(), this.ConnectionString, 900);
 
             return true;
         }
