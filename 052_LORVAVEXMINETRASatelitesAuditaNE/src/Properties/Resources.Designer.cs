@@ -634,5 +634,353 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ((System.Drawing.Bitmap)(ResourceManager.GetObject("auditanetICON", resourceCulture)));
             }
         }
+
+        internal static string GetFacturasCliente {
+            get {
+                return ResourceManager.GetString("GetFacturasCliente", resourceCulture);
+            }
+        }
+
+        internal static string GetFacturasSupplier {
+            get {
+                return ResourceManager.GetString("GetFacturasSupplier", resourceCulture);
+            }
+        }
+
+        internal static string GetProductsClient {
+            get {
+                return ResourceManager.GetString("GetProductsClient", resourceCulture);
+            }
+        }
+
+        internal static string GetProductsSupplier {
+            get {
+                return ResourceManager.GetString("GetProductsSupplier", resourceCulture);
+            }
+        }
+
+        internal static string Get_Dashboard_AN_CFDI_Parcialidades {
+            get {
+                return ResourceManager.GetString("Get_Dashboard_AN_CFDI_Parcialidades", resourceCulture);
+            }
+        }
+
+        internal static string Get_Dashboard_AN_Clave_Producto_Servicio {
+            get {
+                return ResourceManager.GetString("Get_Dashboard_AN_Clave_Producto_Servicio", resourceCulture);
+            }
+        }
+
+        internal static string Get_Dashboard_AN_Uso_CFDI_Common {
+            get {
+                return ResourceManager.GetString("Get_Dashboard_AN_Uso_CFDI_Common", resourceCulture);
+            }
+        }
+
+        internal static string Get_Report_Analisis_Descargado {
+            get {
+                return ResourceManager.GetString("Get_Report_Analisis_Descargado", resourceCulture);
+            }
+        }
+
+        internal static string Get_Report_ClaveProdServ_ComprasVentas {
+            get {
+                return ResourceManager.GetString("Get_Report_ClaveProdServ_ComprasVentas", resourceCulture);
+            }
+        }
+
+        internal static string Get_Report_ClaveProdServ_ComprasVentas_DescripcionProdServ_80_20 {
+            get {
+                return ResourceManager.GetString("Get_Report_ClaveProdServ_ComprasVentas_DescripcionProdServ_80_20", resourceCulture);
+            }
+        }
+
+        internal static string Get_Report_ClaveProdServ_ComprasVentas_EntidadesFederativas_80_20 {
+            get {
+                return ResourceManager.GetString("Get_Report_ClaveProdServ_ComprasVentas_EntidadesFederativas_80_20", resourceCulture);
+            }
+        }
+
+        internal static string Get_Report_ClaveProdServ_ComprasVentas_RFCRazones_80_20 {
+            get {
+                return ResourceManager.GetString("Get_Report_ClaveProdServ_ComprasVentas_RFCRazones_80_20", resourceCulture);
+            }
+        }
+
+        internal static string Get_Subset_AN_Tipo_Relacion_Detail {
+            get {
+                return ResourceManager.GetString("Get_Subset_AN_Tipo_Relacion_Detail", resourceCulture);
+            }
+        }
+
+        internal static string Get_Subset_AN_Tipo_Relacion_Main {
+            get {
+                return ResourceManager.GetString("Get_Subset_AN_Tipo_Relacion_Main", resourceCulture);
+            }
+        }
+
+        internal static string Get_Visor_gMetadatos {
+            get {
+                return ResourceManager.GetString("Get_Visor_gMetadatos", resourceCulture);
+            }
+        }
+
+        internal static string RPT_PagosERPvsAuditaNET {
+            get {
+                return ResourceManager.GetString("RPT_PagosERPvsAuditaNET", resourceCulture);
+            }
+        }
+
+        internal static string RPT_USP_GetDeduccionesAuditaNET {
+            get {
+                return ResourceManager.GetString("RPT_USP_GetDeduccionesAuditaNET", resourceCulture);
+            }
+        }
+
+        internal static string RPT_USP_GetPercepcionesAuditaNET {
+            get {
+                return ResourceManager.GetString("RPT_USP_GetPercepcionesAuditaNET", resourceCulture);
+            }
+        }
+
+        internal static string RPT_USP_GetReciboNomina {
+            get {
+                return ResourceManager.GetString("RPT_USP_GetReciboNomina", resourceCulture);
+            }
+        }
+
+        internal static string ReporteComparativo_Cliente_Proveedor {
+            get {
+                return ResourceManager.GetString("ReporteComparativo_Cliente_Proveedor", resourceCulture);
+            }
+        }
+
+        internal static string SP_AUD_GETIMPUESTOSXCOMPROBANTE {
+            get {
+                return ResourceManager.GetString("SP_AUD_GETIMPUESTOSXCOMPROBANTE", resourceCulture);
+            }
+        }
+
+        internal static string SP_GetQRCode {
+            get {
+                return ResourceManager.GetString("SP_GetQRCode", resourceCulture);
+            }
+        }
+
+        internal static string SP_get_Company_Info {
+            get {
+                return ResourceManager.GetString("SP_get_Company_Info", resourceCulture);
+            }
+        }
+
+        internal static string aud_query_productosanual {
+            get {
+                return ResourceManager.GetString("aud_query_productosanual", resourceCulture);
+            }
+        }
+
+        internal static string rpt_aud_DevolucionIVASAT {
+            get {
+                return ResourceManager.GetString("rpt_aud_DevolucionIVASAT", resourceCulture);
+            }
+        }
+
+        internal static string scr_AuditaNET_BusquedaAvanzada {
+            get {
+                return ResourceManager.GetString("scr_AuditaNET_BusquedaAvanzada", resourceCulture);
+            }
+        }
+
+        internal static string scr_AuditaNET_ResumenMensualCancelados {
+            get {
+                return ResourceManager.GetString("scr_AuditaNET_ResumenMensualCancelados", resourceCulture);
+            }
+        }
+
+        internal static string scr_AuditaNet_ResumenMensual {
+            get {
+                return ResourceManager.GetString("scr_AuditaNet_ResumenMensual", resourceCulture);
+            }
+        }
+
+        internal static string scr_Auditar2 {
+            get {
+                return ResourceManager.GetString("scr_Auditar2", resourceCulture);
+            }
+        }
+
+        internal static string scr_Auditar3 {
+            get {
+                return ResourceManager.GetString("scr_Auditar3", resourceCulture);
+            }
+        }
+
+        internal static string scr_Auditar4 {
+            get {
+                return ResourceManager.GetString("scr_Auditar4", resourceCulture);
+            }
+        }
+
+        internal static string scr_AuditarConImpuestos {
+            get {
+                return ResourceManager.GetString("scr_AuditarConImpuestos", resourceCulture);
+            }
+        }
+
+        internal static string scr_AuditarNomina {
+            get {
+                return ResourceManager.GetString("scr_AuditarNomina", resourceCulture);
+            }
+        }
+
+        internal static string scr_Auditar_FenreVik {
+            get {
+                return ResourceManager.GetString("scr_Auditar_FenreVik", resourceCulture);
+            }
+        }
+
+        internal static string scr_ComprobantesDetalladoSAT {
+            get {
+                return ResourceManager.GetString("scr_ComprobantesDetalladoSAT", resourceCulture);
+            }
+        }
+
+        internal static string scr_Create_NonClustered_Indexes {
+            get {
+                return ResourceManager.GetString("scr_Create_NonClustered_Indexes", resourceCulture);
+            }
+        }
+
+        internal static string scr_Guardata_BusquedaAvanzada {
+            get {
+                return ResourceManager.GetString("scr_Guardata_BusquedaAvanzada", resourceCulture);
+            }
+        }
+
+        internal static string scr_ResumenAnual {
+            get {
+                return ResourceManager.GetString("scr_ResumenAnual", resourceCulture);
+            }
+        }
+
+        internal static string scr_ResumenAnualPagos {
+            get {
+                return ResourceManager.GetString("scr_ResumenAnualPagos", resourceCulture);
+            }
+        }
+
+        internal static string scr_ResumenAnualPagos2 {
+            get {
+                return ResourceManager.GetString("scr_ResumenAnualPagos2", resourceCulture);
+            }
+        }
+
+        internal static string usp_RPT_AuditanetRetenciones {
+            get {
+                return ResourceManager.GetString("usp_RPT_AuditanetRetenciones", resourceCulture);
+            }
+        }
+
+        internal static string usp_RPT_ComprobantesPendientesImportarMetadatos {
+            get {
+                return ResourceManager.GetString("usp_RPT_ComprobantesPendientesImportarMetadatos", resourceCulture);
+            }
+        }
+
+        internal static string usp_RPT_GET_COMERCIOEXTERIORSAT {
+            get {
+                return ResourceManager.GetString("usp_RPT_GET_COMERCIOEXTERIORSAT", resourceCulture);
+            }
+        }
+
+        internal static string usp_RPT_GET_FACTURABYPAGOSSAT {
+            get {
+                return ResourceManager.GetString("usp_RPT_GET_FACTURABYPAGOSSAT", resourceCulture);
+            }
+        }
+
+        internal static string usp_RPT_GET_PAGOSSAT {
+            get {
+                return ResourceManager.GetString("usp_RPT_GET_PAGOSSAT", resourceCulture);
+            }
+        }
+
+        internal static string usp_RPT_MetadatosVSCFDI {
+            get {
+                return ResourceManager.GetString("usp_RPT_MetadatosVSCFDI", resourceCulture);
+            }
+        }
+
+        internal static string usp_TruncateTable {
+            get {
+                return ResourceManager.GetString("usp_TruncateTable", resourceCulture);
+            }
+        }
+
+        internal static byte[] Ventas_Cliente_80_20 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("Ventas_Cliente_80_20", resourceCulture)));
+            }
+        }
+
+        internal static byte[] Compras_Proveedores_80_20 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("Compras_Proveedores_80_20", resourceCulture)));
+            }
+        }
+
+        internal static byte[] Ventas_Totales03 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("Ventas_Totales03", resourceCulture)));
+            }
+        }
+
+        internal static byte[] Compras_Totales02 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("Compras_Totales02", resourceCulture)));
+            }
+        }
+
+        internal static byte[] ResumenIngresoVsEgreso01 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("ResumenIngresoVsEgreso01", resourceCulture)));
+            }
+        }
+
+        internal static byte[] Ventas_producto_80_20 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("Ventas_producto_80_20", resourceCulture)));
+            }
+        }
+
+        internal static byte[] Compras_Producto_80_20_04 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("Compras_Producto_80_20_04", resourceCulture)));
+            }
+        }
+
+        internal static byte[] ReportComparativoClientes {
+            get {
+                return ((byte[])(ResourceManager.GetObject("ReportComparativoClientes", resourceCulture)));
+            }
+        }
+
+        internal static byte[] ReportComparativoSuppliers {
+            get {
+                return ((byte[])(ResourceManager.GetObject("ReportComparativoSuppliers", resourceCulture)));
+            }
+        }
+
+        internal static byte[] rpt_aud_products01_0_2 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("rpt_aud_products01_0_2", resourceCulture)));
+            }
+        }
+
+        internal static string CuboProductos {
+            get {
+                return ResourceManager.GetString("CuboProductos", resourceCulture);
+            }
+        }
     }
 }

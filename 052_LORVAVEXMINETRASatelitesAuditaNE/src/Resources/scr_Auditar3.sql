@@ -1,0 +1,17 @@
+-- AuditaNet_Auditoria3: the CFDI downloaded from the SAT of origin @ORIGEN in month @MES of year @ANIO (dated by the
+-- stamp when @PORFECHATIMBRADO = 1, else by the CFDI date), each beside the company's own record of it in Guardata's
+-- master (by UUID), with the payroll receipts on each side counted. CLS_Reports_BAL writes the books' tables in place
+-- of @gMaestraSAT@, @gMaestra@, @gComprobanteSATENC@, @gRecibosSAT@, @gComprobanteENC@ and @gRecibos@.
+SELECT S.UUIDSAT, S.SerieSAT, S.FolioSAT, S.TipoComprobanteSAT, S.RFCEmisorSAT, S.RazonSocialEmisorSAT, S.RFCReceptorSAT,
+       S.RazonSocialReceptorSAT, S.FechaFacturacionSAT, S.FechaTimbradoSAT, S.SubtotalSAT, S.IvaSAT, S.TotalSAT, S.EstatusSAT,
+       CASE WHEN G.Num_Doc IS NULL THEN 'NO' ELSE 'SI' END AS Encontrado, G.Total AS TotalEmpresa,
+       (SELECT COUNT(*) FROM [@gComprobanteSATENC@] C INNER JOIN [@gRecibosSAT@] R ON R.ComprobanteIdSAT = C.Num_Doc
+         WHERE C.UUIDSAT = S.UUIDSAT AND R.Num_Doc > 0) AS RecibosSAT,
+       (SELECT COUNT(*) FROM [@gComprobanteENC@] C INNER JOIN [@gRecibos@] R ON R.ComprobanteId = C.Num_Doc
+         WHERE C.UUID = S.UUIDSAT AND R.Num_Doc > 0) AS RecibosEmpresa
+FROM [@gMaestraSAT@] S
+LEFT JOIN [@gMaestra@] G ON G.UUID = S.UUIDSAT AND G.Num_Doc > 0
+WHERE S.Num_Doc > 0 AND S.OrigenSAT = @ORIGEN
+  AND YEAR(CASE WHEN @PORFECHATIMBRADO = 1 THEN S.FechaTimbradoSAT ELSE S.FechaFacturacionSAT END) = @ANIO
+  AND MONTH(CASE WHEN @PORFECHATIMBRADO = 1 THEN S.FechaTimbradoSAT ELSE S.FechaFacturacionSAT END) = @MES
+ORDER BY S.FechaFacturacionSAT
