@@ -982,5 +982,23 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ResourceManager.GetString("CuboProductos", resourceCulture);
             }
         }
+
+        internal static string Get_ReportePaper {
+            get {
+                return ResourceManager.GetString("Get_ReportePaper", resourceCulture);
+            }
+        }
+
+        internal static string Get_ReportePaper02 {
+            get {
+                return ResourceManager.GetString("Get_ReportePaper02", resourceCulture);
+            }
+        }
+
+        internal static byte[] RPT_Paper14 {
+            get {
+                return ((byte[])(ResourceManager.GetObject("RPT_Paper14", resourceCulture)));
+            }
+        }
     }
 }
