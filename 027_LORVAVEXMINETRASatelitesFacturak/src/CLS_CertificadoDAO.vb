@@ -326,14 +326,14 @@ Partial Public Class CLS_CertificadoDAO
         Dim ErrorSQL As String = String.Empty
         Try
             Dim dt As DataTable = GetHeaderTableSchema(CLS_CertificadoDAO.BookName)
-            Dim RecCount As Integer = SqlHelper.ExecuteScalar(String.Format("Select count(*) From {0}", CLS_CertificadoDAO.BookName), ConnectionString)
+            Dim RecCount As Integer = SqlHelper.ExecuteScalar(String.Format(My.Resources.QRY_CheckXmlTemplate, CLS_CertificadoDAO.BookName), ConnectionString)
             If (dt IsNot Nothing) Then
-                ' Columns are checked and added only when the table already has rows. An empty
-                ' table is left as it is.
+                ' RecCount is the book's template: its fields are registered there and the
+                ' missing columns added.
                 If (dt.Columns.Count > 0 AndAlso RecCount > 0) Then
                     Dim Item As Integer = 0
                     Dim FieldName As String = "SERIALNUMBER"
-                    Dim FielCheck As String = String.Format("Update {0} SET SERIALNUMBER=clave_cendis", FieldName)
+                    Dim FielCheck As String = String.Format("{0} NVARCHAR(10) NULL", FieldName)
                     Dim FieldQuery As String = "SERIALNUMBER"
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -343,7 +343,7 @@ Partial Public Class CLS_CertificadoDAO
                     ' passed to CheckFieldinTemplate for each field.
                     Item += 1
                     FieldName = "VALIDFROM"
-                    FielCheck = "CONVERT(DateTime, '" & FieldName & "', 112)"
+                    FielCheck = FieldName & " DATETIME NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -351,7 +351,7 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Fecha, FieldName, RecCount, FieldQuery, 0)
                     Item += 1
                     FieldName = "VALIDTO"
-                    FielCheck = "CONVERT(DateTime, '" & FieldName & "', 112)"
+                    FielCheck = FieldName & " DATETIME NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -359,7 +359,7 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Fecha, FieldName, RecCount, FieldQuery, 0)
                     Item += 1
                     FieldName = "ACTIVE"
-                    FielCheck = "Identity" & FieldName & "( )"
+                    FielCheck = FieldName & " INT NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -367,7 +367,7 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Numero, FieldName, RecCount, FieldQuery, 0)
                     Item += 1
                     FieldName = "LABEL"
-                    FielCheck = " SUBSTRING(" & FieldName & ",1,30) "
+                    FielCheck = FieldName & " NVARCHAR(MAX) NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -375,7 +375,7 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Texto, FieldName, RecCount, FieldQuery, 8000)
                     Item += 1
                     FieldName = "PFXPASSWORD"
-                    FielCheck = " SUBSTRING(" & FieldName & ",1,15) "
+                    FielCheck = FieldName & " NVARCHAR(50) NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -383,7 +383,7 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Texto, FieldName, RecCount, FieldQuery, 50)
                     Item += 1
                     FieldName = "KEYFILEBYTES"
-                    FielCheck = " SUBSTRING(" & FieldName & ",1,8000) "
+                    FielCheck = FieldName & " VARBINARY(MAX) NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -391,7 +391,7 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Texto, FieldName, RecCount, FieldQuery, 50)
                     Item += 1
                     FieldName = "CERTIFICATEFILE"
-                    FielCheck = " SUBSTRING(" & FieldName & ",1,8000) "
+                    FielCheck = FieldName & " VARBINARY(MAX) NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -399,7 +399,7 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Texto, FieldName, RecCount, FieldQuery, 50)
                     Item += 1
                     FieldName = "PASSWORD"
-                    FielCheck = " SUBSTRING(" & FieldName & ",1,15) "
+                    FielCheck = FieldName & " NVARCHAR(50) NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
@@ -407,12 +407,26 @@ Partial Public Class CLS_CertificadoDAO
                     CheckFieldinTemplate(Item, FieldType.Texto, FieldName, RecCount, FieldQuery, 50)
                     Item += 1
                     FieldName = "PRIVATEKEYLENGTH"
-                    FielCheck = " SUBSTRING(" & FieldName & ",1,50) "
+                    FielCheck = FieldName & " INT NULL"
                     FieldQuery = " "
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
                     End If
                     CheckFieldinTemplate(Item, FieldType.Numero, FieldName, RecCount, FieldQuery, 50)
+                    Item += 1
+                    FieldName = "PFXFILE"
+                    FielCheck = FieldName & " VARBINARY(MAX) NULL"
+                    If Not dt.Columns.Contains(FieldName) Then
+                        ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
+                    End If
+                    CheckFieldinTemplate(Item, FieldType.Texto, FieldName, RecCount, FieldQuery, 50)
+                    Item += 1
+                    FieldName = "RESULTKEYFILE"
+                    FielCheck = FieldName & " VARBINARY(MAX) NULL"
+                    If Not dt.Columns.Contains(FieldName) Then
+                        ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
+                    End If
+                    CheckFieldinTemplate(Item, FieldType.Texto, FieldName, RecCount, FieldQuery, 50)
 
                     ' All missing columns collected above go out in a single ALTER TABLE ... ADD
                     ' statement, separated by commas.
