@@ -1,11 +1,12 @@
 -- AuditaNet_ResumenAnualPagos: per month of year @ANIO, the payment CFDI (type P) downloaded from the SAT of origin
--- @ORIGEN: count and amount paid, dated by the payment (@FECHAPAGO = 1) or by the CFDI. The general configuration's
--- table (gGeneralConfigTableName) names the company. @INICIALES is the user's initials.
-SELECT (SELECT MAX(RFC) FROM gGeneralConfigTableName) AS RFC,
-       MONTH(CASE WHEN @FECHAPAGO = 1 THEN FechaPagoSAT ELSE FechaFacturacionSAT END) AS Mes,
-       COUNT(*) AS Cantidad, SUM(MontoPagoSAT) AS Monto
-FROM gMaestraSAT
-WHERE Num_Doc > 0 AND TipoComprobanteSAT = 'P' AND OrigenSAT = @ORIGEN
-  AND YEAR(CASE WHEN @FECHAPAGO = 1 THEN FechaPagoSAT ELSE FechaFacturacionSAT END) = @ANIO
-GROUP BY MONTH(CASE WHEN @FECHAPAGO = 1 THEN FechaPagoSAT ELSE FechaFacturacionSAT END)
-ORDER BY 2
+-- @ORIGEN: count and amount paid, dated by the payment (@FECHAPAGO = 1) or by the CFDI (0); without an answer, as the
+-- general configuration's date type (TipoFecha of gGeneralConfigTableName) says. @INICIALES is the user's initials.
+SELECT MONTH(CASE WHEN C.PorPago = 1 THEN M.FechaPagoSAT ELSE M.FechaFacturacionSAT END) AS Mes,
+       COUNT(*) AS Cantidad, SUM(M.MontoPagoSAT) AS Monto
+FROM gMaestraSAT M
+CROSS JOIN (SELECT CASE WHEN ISNULL(@FECHAPAGO, CASE WHEN MAX(TipoFecha) = 'FechaPago' THEN 1 ELSE 0 END) = 1 THEN 1 ELSE 0 END AS PorPago
+            FROM gGeneralConfigTableName) C
+WHERE M.Num_Doc > 0 AND M.TipoComprobanteSAT = 'P' AND M.OrigenSAT = @ORIGEN
+  AND YEAR(CASE WHEN C.PorPago = 1 THEN M.FechaPagoSAT ELSE M.FechaFacturacionSAT END) = @ANIO
+GROUP BY MONTH(CASE WHEN C.PorPago = 1 THEN M.FechaPagoSAT ELSE M.FechaFacturacionSAT END)
+ORDER BY 1
