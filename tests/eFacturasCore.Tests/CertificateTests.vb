@@ -54,4 +54,24 @@ Public Class CertificateTests
         Dim Refused As Exception = Assert.ThrowsAny(Of Exception)(Function() Certificates.ProcessCertificatePrivateFile(WriteCsd("other", Generator.GenerateKeyPair())))
         Assert.Contains("no es una llave privada valida", Refused.Message)
     End Sub
+
+    ''' <summary>
+    ''' The installer's database check (twice) makes the certificates' book with its columns, its
+    ''' table change passes, and an imported CSD is stored and read back.
+    ''' </summary>
+    <Fact>
+    Public Sub TheInstallersCertificatesBookStoresAnImportedCsd()
+        For Run As Integer = 1 To 2
+            MOD_Funciones.VerifyDataBase()
+        Next
+        Dim Certificates As New CLS_CertificadoBAL With {.ConnectionString = Project.ConnectionString, .TempPath = Folder}
+        Certificates.AlterTableCertificateTable()
+        Dim Csd As CLS_CertificadoInfo = Certificates.ProcessCertificatePrivateFile(WriteCsd("csd"))
+
+        Dim Stored As CLS_CertificadoInfo = Certificates.GetCertificado(Certificates.Save(Csd))
+        Assert.Equal(Csd.SerialNumber, Stored.SerialNumber)
+        Assert.Equal(File.ReadAllBytes(Csd.CetificateFile), Stored.CetificateFileBytes)
+        Assert.Equal(Csd.KeyFileBytes, Stored.KeyFileBytes)
+        Assert.Equal(1, Certificates.GetCertificadosTable().Rows.Count)
+    End Sub
 End Class
