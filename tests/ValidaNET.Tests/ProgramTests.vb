@@ -15,8 +15,8 @@ Public Class ProgramTests
     End Function
 
     ''' <summary>
-    ''' The installer's books all stand after the first run, and once after a second. (After the issued CFD
-    ''' books' column check and the operations' books it stops at the certificates' table, whose book gets no columns: see README.)
+    ''' The installer's books all stand after the first run, and once after a second, the certificates' book with its
+    ''' columns. (After the certificates' table it stops at the receipt types' report column, eFO_Report: see README.)
     ''' </summary>
     <Fact>
     Public Sub CHKAUTO_installs_the_books_once_and_reports_its_progress()
@@ -27,10 +27,13 @@ Public Class ProgramTests
             RunChkAuto()
             Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")),
                   Twice As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM (SELECT [Name] FROM CONF_BLOQ GROUP BY [Name] HAVING COUNT(*) > 1) AS T", Connection),
-                  Own As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM CONF_BLOQ WHERE [Name] IN ('HistorialEstatusPagado', 'COM_DocumentoGeneral')", Connection)
+                  Own As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM CONF_BLOQ WHERE [Name] IN ('HistorialEstatusPagado', 'COM_DocumentoGeneral')", Connection),
+                  Certificates As New Data.SqlClient.SqlCommand("SELECT COUNT(SERIALNUMBER) + COUNT(CERTIFICATEFILE) + COUNT(PFXFILE) + COUNT(KEYFILEBYTES) FROM CERTIFICATEDB", Connection)
                 Connection.Open()
                 Assert.Equal(0, CInt(Twice.ExecuteScalar()))
                 Assert.Equal(2, CInt(Own.ExecuteScalar()))
+                ' The certificates' book has the columns its data class writes.
+                Assert.Equal(0, CInt(Certificates.ExecuteScalar()))
             End Using
         End Using
     End Sub
