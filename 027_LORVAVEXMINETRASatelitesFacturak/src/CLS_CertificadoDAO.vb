@@ -333,7 +333,7 @@ Partial Public Class CLS_CertificadoDAO
                 If (dt.Columns.Count > 0 AndAlso RecCount > 0) Then
                     Dim Item As Integer = 0
                     Dim FieldName As String = "SERIALNUMBER"
-                    Dim FielCheck As String = String.Format("{0} NVARCHAR(10) NULL", FieldName)
+                    Dim FielCheck As String = String.Format("{0} NVARCHAR(20) NULL", FieldName)
                     Dim FieldQuery As String = "SERIALNUMBER"
                     If Not dt.Columns.Contains(FieldName) Then
                         ErrorSQL &= IIf(ErrorSQL.Trim = String.Empty, FielCheck, ", " & FielCheck)
