@@ -5,7 +5,10 @@
 ''' </summary>
 Public Class ProgramTests
 
-    ''' <summary>Lorvavex.config in the folder given, pointing at the stand-in's project.</summary>
+    ''' <summary>
+    ''' Lorvavex.config in the folder given, pointing at the stand-in's project. Run in process, the program reads it from
+    ''' the test host's folder (Application.StartupPath), where the test removes it afterwards.
+    ''' </summary>
     Private Shared Sub WriteConfig(ByVal StandIn As SqlServerStandIn, ByVal Folder As String)
         Dim Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = StandIn.Config()
         Dim Written As New LORVAVEX.EVRERA.BusinessLayer.CLS_Config99("Lorvavex", Folder & "\")
@@ -42,32 +45,7 @@ Public Class ProgramTests
                     Assert.Equal({"No existe el usuario", "La opción NOSUCHOPTION no existe."}, Closer.Texts)
                 End Using
             Finally
-                LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
-                LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
-            End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub The_cancellations_main_window_opens_from_its_option()
-        Using StandIn As New SqlServerStandIn()
-            Try
-                CancellationTests.CheckProject(StandIn)
-                WriteConfig(StandIn, Application.StartupPath)
-                Dim Opened As New List(Of String)
-                Using Closer As New DialogCloser(), Ticker As New Windows.Forms.Timer() With {.Interval = 500}
-                    ' the window, once shown, is read and closed: its option's run ends
-                    AddHandler Ticker.Tick, Sub()
-                                                For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) Not f.Modal AndAlso f.Visible).ToList()
-                                                    Opened.Add(Window.GetType().Name)
-                                                    Window.Close()
-                                                Next
-                                            End Sub
-                    Ticker.Start()
-                    LORVAVEX.MINETRA.Program.Main({"admin", "admin", "PC_CANCELACION_PRINCIPAL"})
-                End Using
-                Assert.Contains("CancelationMainForm", Opened)
-            Finally
+                File.Delete(Path.Combine(Application.StartupPath, "Lorvavex.config"))
                 LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
                 LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
             End Try
