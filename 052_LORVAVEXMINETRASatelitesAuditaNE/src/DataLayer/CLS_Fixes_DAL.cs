@@ -504,7 +504,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         permission_data.Rows.Add(oOne.Id, true);
                     }
 
-                    new CLS_MenuPermitions().SaveMenuPermition(code,permission_data,(int)permission_type);
+                    // Estuder saves the permissions one item at a time, in the table of the kind of code
+                    CLS_MenuPermitions permitions = new CLS_MenuPermitions();
+                    foreach (DataRow row in permission_data.Rows)
+                    {
+                        int itemId = (int)row["Id"];
+                        bool estatus = (bool)row["Estatus"];
+                        if (permission_type == ePermissionType.USER)
+                            permitions.SaveMenuPermition(code, itemId, estatus);
+                        else if (permission_type == ePermissionType.POSITION)
+                            permitions.SavePositionMenuPermition(code, itemId, estatus);
+                        else
+                            permitions.SaveGroupMenuPermition(code, itemId, estatus);
+                    }
                 }
             }
             catch (Exception ex)
