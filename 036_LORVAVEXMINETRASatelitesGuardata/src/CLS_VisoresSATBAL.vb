@@ -212,6 +212,31 @@ Public Class CLS_VisoresSATBAL
     End Function
 
     ''' <summary>
+    ''' The viewers' settings as project variables, with the defaults their procedures take when the variable is
+    ''' missing: decimals kept (2), rounding style (DOWN), how the RFC regimes are generated (AUTOGENERATE), the first
+    ''' year generated (2022) and the module generated (AUDITANET). Each is created only when it does not exist.
+    ''' </summary>
+    Public Function CreateVarEnvLimitDecimals() As Integer
+        Return VisoresSATDAL.CreateVarEnv("LIMIT_DECIMALS_VISORES", "NUMERO", String.Empty, 2)
+    End Function
+
+    Public Function CreateVarEnvStyleOfRound() As Integer
+        Return VisoresSATDAL.CreateVarEnv("STYLE_ROUND_VISORES", "TEXTO", "DOWN", 0)
+    End Function
+
+    Public Function CreateVarEnvTyperRFCRegimenesGeneration() As Integer
+        Return VisoresSATDAL.CreateVarEnv("TYPE_RFC_REGIMEN_GENERATION", "TEXTO", "AUTOGENERATE", 0)
+    End Function
+
+    Public Function CreateVarEnvYearInitGeneration() As Integer
+        Return VisoresSATDAL.CreateVarEnv("YEAR_INIT_GENERATION", "NUMERO", String.Empty, 2022)
+    End Function
+
+    Public Function CreateVarEnvModuleGeneration() As Integer
+        Return VisoresSATDAL.CreateVarEnv("MODULE_GENERATION", "TEXTO", "AUDITANET", 0)
+    End Function
+
+    ''' <summary>
     ''' Date is a value type, so this never returns Nothing. Any empty case depends on what the data
     ''' layer returns.
     ''' </summary>

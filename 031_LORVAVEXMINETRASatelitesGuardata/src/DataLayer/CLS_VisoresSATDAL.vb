@@ -214,6 +214,19 @@ Namespace DataLayer
                 .VariableType = "FECHA", .ValueType = "FECHA", .FechaValue = Date.MinValue})
         End Function
 
+        ''' <summary>
+        ''' Creates the project variable COMMON/COMMON/VariableName that the viewers' default procedures read, with its
+        ''' first value, when it does not exist yet; returns its Id.
+        ''' </summary>
+        Public Function CreateVarEnv(VariableName As String, ValueType As String, TextoValue As String, NumeroValue As Double) As Integer
+            Dim bal As New CLS_ProjectVariableBAL With {.ConnectionString = ConnectionString}
+            Dim variable As CLS_ProjectVariableInfo = bal.GetProjectVariable(VarProgram, VarSection, VariableName)
+            If variable IsNot Nothing AndAlso variable.Id > 0 Then Return variable.Id
+            Return bal.Save(New CLS_ProjectVariableInfo With {
+                .ProgramName = VarProgram, .SectionName = VarSection, .VariableName = VariableName,
+                .VariableType = ValueType, .ValueType = ValueType, .TextoValue = TextoValue, .NumeroValue = NumeroValue, .FechaValue = Date.MinValue})
+        End Function
+
         Public Function GetVarEnvLastUpdate() As Date
             Dim variable As CLS_ProjectVariableInfo = LastUpdateVariable()
             Return If(variable Is Nothing, Date.MinValue, variable.FechaValue)

@@ -43,6 +43,14 @@ Namespace BusinessLayer
             VisorSATDAL = New CLS_VisorPortalSATDAL()
         End Sub
 
+        ''' <summary>
+        ''' Creates the project variable of the general viewer's last update (COMMON/COMMON/LAST_UPDATE_VISOR_GENERAL,
+        ''' which PROC_VISOR_GENERAL_LAST_UPDATE reads) when it does not exist yet; returns its Id.
+        ''' </summary>
+        Public Function CreateVarEnvLastUpdate() As Integer
+            Return New CLS_VisoresSATDAL With {.ConnectionString = ConnectionString}.CreateVarEnv("LAST_UPDATE_VISOR_GENERAL", "FECHA", String.Empty, 0)
+        End Function
+
 #Region "Save"
         ''' <summary>
         ''' Save actions regarding only one object

@@ -1,5 +1,7 @@
 using System.Collections.Generic;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
+using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
@@ -46,6 +48,31 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             structure.Book.Name = BookNameSAT;
             structure.Template.Description = BookNameSAT;
             return structure;
+        }
+
+        /// <summary>
+        /// The report of the payroll receipts imported from the SAT ("NominasImportadasSAT", which the program's
+        /// option opens by name): the live rows of the SAT receipts book. Created once, refreshed while the report
+        /// lets the installer update it; returns its Id.
+        /// </summary>
+        public int GetOrCreateReportReporteNominasImportadasSAT()
+        {
+            const string reportName = "NominasImportadasSAT";
+            string tableName = new CLS_MAESTRA().GetHeaderTableName(BookNameSAT);
+            CLS_ReportBAL reportBAL = new CLS_ReportBAL();
+            CLS_ReportInfo reportInfo = reportBAL.GetReport(reportName);
+            if (reportInfo == null || reportInfo.Id <= 0)
+                reportInfo = new CLS_ReportInfo();
+            reportInfo.Name = reportName;
+            reportInfo.Description = "Nóminas importadas del SAT.";
+            reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+            reportInfo.SQLStatement = string.Format("SELECT * FROM {0} WHERE NUM_DOC > 0", tableName);
+            int currentReportId = 0;
+            if (reportInfo.ActualizarPorChk)
+                currentReportId = reportBAL.Save(reportInfo, new List<CLS_ReportQuestionInfo>());
+            if (reportInfo.Id > 0)
+                currentReportId = reportInfo.Id;
+            return currentReportId;
         }
     }
 }

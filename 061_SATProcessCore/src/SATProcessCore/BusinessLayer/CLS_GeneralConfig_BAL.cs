@@ -1,3 +1,6 @@
+using System.Linq;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
+using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using SATProcessCore.DataLayer;
 using SATProcessCore.EntityObjects;
 
@@ -46,6 +49,54 @@ namespace SATProcessCore.BusinessLayer
         public CLS_GeneralConfig_Info GetGeneralConfigInfo(string ConnectionString)
         {
             return GeneralConfigDAL.GetGeneralConfigInfo(ConnectionString);
+        }
+
+        /// <summary>
+        /// The structure of the configuration book (SATBrowserConfig) with the columns the data class reads and
+        /// writes, for the installers that create the books.
+        /// </summary>
+        public CLS_BookStructure GetBookStructure(string AssemblyName)
+        {
+            string[] texts = { "dirfacEmitidas", "dirfacRecibidas", "dirRetEmitidas", "dirRetRecibidas", "TipoFecha", "dirImport", "dirProcessed", "dirError", "FormatOutputName", "IDProyZalbeno", "DownloadZipPath", "OutputPath" };
+            string[] flags = { "importClient", "importProduct", "importSupplier", "importSupplierProduct", "importTrabajador", "importTrabajadorProduct", "MostrarImpuestos", "MostrarImpuestosSum", "MostrarImpuestosDet", "ImportarZalbeno", "TryMonth", "VisualizarInmediatamente", "ForceAnalysis", "LimpiarBitacora", "VisualizarResumen" };
+            string[] numbers = { "IntervalDays", "PartDay1", "PartDay2", "frecuenciaDescarga", "descargaAutomatica", "ImportacionAutomatica", "MonitorAutomatico", "TypeBackupZip", "DiasAntiguedad" };
+            CLS_Template_Field_Collection fields = new CLS_Template_Field_Collection();
+            int y = 5;
+            foreach (var column in texts.Select(n => new { n, t = "TEXTO", l = 4000 }).Concat(flags.Select(n => new { n, t = "SINO", l = 1 })).Concat(numbers.Select(n => new { n, t = "NUMERO", l = 10 })).Concat(new[] { new { n = "ContrasenaSAT", t = "CLAVE", l = 250 } }))
+            {
+                fields.Add(new CLS_Template_Fields { Coord_X = 5, Coord_Y = y, Description = column.n, FieldName = column.n, FieldType = column.t, Length = column.l, Width = 300, SectionType = 'E', TabIndex = y / 20 + 1 });
+                y += 20;
+            }
+            CLS_BookInfo book = new CLS_BookInfo { Name = CLS_GeneralConfig_DAL.BookName, Description = "Configuración general de AuditaNET.", HeaderTableName = CLS_GeneralConfig_DAL.BookName, ActualFolio = 1, InitialFolio = 1, Status = CLS_BookInfo.eStatus.Active };
+            CLS_Template template = new CLS_Template { Description = CLS_GeneralConfig_DAL.BookName, Version = "1.0.0.0", Fields = fields };
+            return new CLS_BookStructure(AssemblyName, book, "", template);
+        }
+
+        /// <summary>
+        /// Stores the first configuration (the readers' defaults, with the folders under the program's folder) when
+        /// the book holds none.
+        /// </summary>
+        public int FillDefaultDAtabase()
+        {
+            if (!GeneralConfigDAL.IsGeneralConfigEmpty())
+                return 0;
+            string root = System.IO.Path.Combine(System.Environment.CurrentDirectory, "AuditaNET");
+            return GeneralConfigDAL.Insert(new CLS_GeneralConfig_Info
+            {
+                TipoFecha = "FECHA", FolderFacturasEmitidas = System.IO.Path.Combine(root, "Emitidas"), FolderFacturasRecibidas = System.IO.Path.Combine(root, "Recibidas"),
+                FolderRetencionesEmitidas = System.IO.Path.Combine(root, "RetencionesEmitidas"), FolderRetencionesRecibidas = System.IO.Path.Combine(root, "RetencionesRecibidas"),
+                ImportXMLPath = System.IO.Path.Combine(root, "Importar"), ImportProcessedPath = System.IO.Path.Combine(root, "Procesados"), ImportErrorPath = System.IO.Path.Combine(root, "Errores"),
+                ContrasenaSAT = string.Empty, FormatOutputName = string.Empty, IDProyZalbeno = string.Empty, DownloadZipPath = string.Empty, OutputPath = string.Empty,
+                IntervalDays = 1, PartDay1 = 0, PartDay2 = 0, descargaAutomatica = CLS_GeneralConfig_Info.TipoDescarga.Preguntar,
+                ImportacionAutomatica = CLS_GeneralConfig_Info.TipoImportacion.Automatica, MonitorAutomatico = CLS_GeneralConfig_Info.TipoMonitor.Automatico,
+                TypeBackupZip = CLS_GeneralConfig_Info.TipoRespaldo.Ninguna, VisualizarResumen = true
+            });
+        }
+
+        /// <summary>Turns on the summary view where the stored configuration has never set it.</summary>
+        public int UpdateFieldVisualizarResumen(bool Enabled)
+        {
+            return GeneralConfigDAL.UpdateFieldVisualizarResumen(Enabled);
         }
     }
 }
