@@ -60,5 +60,22 @@ Namespace BusinessLayer
                 dq.Insert(Impuesto)
             Next
         End Sub
+
+        ''' <summary>
+        ''' The structure of the book (the taxes of each line of the imported receipts) with the columns the data class writes, for the installers that create the
+        ''' books (AuditaNET's).
+        ''' </summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Dim Fields As New CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection
+            Dim Y As Integer = 5
+            For Each Column As String In "IdDetalle:NUMERO:E Importe:NUMERO:E Impuesto:TEXTO:E Base:NUMERO:E TasaOCuota:NUMERO:E Tipo:TEXTO:E TipoFactor:TEXTO:E ClaveGuidDet:TEXTO:E".Split(" "c)
+                Dim Part() As String = Column.Split(":"c)
+                Fields.Add(New CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields With {.Coord_X = 5, .Coord_Y = Y, .Description = Part(0), .FieldName = Part(0),
+                    .FieldType = Part(1), .Length = If(Part(1) = "TEXTO", 250, 18), .Width = 200, .SectionType = Part(2)(0), .TabIndex = Fields.Count + 1})
+                Y += 20
+            Next
+            Dim Book As New CoreFoundation.eBook.EntityObjects.CLS_BookInfo With {.Name = dq.BookName, .Description = dq.BookName, .HeaderTableName = dq.BookName, .ActualFolio = 1, .InitialFolio = 1}
+            Return New CoreFoundation.eBook.BusinessLayer.CLS_BookStructure(AssemblyName, Book, "", New CoreFoundation.eBook.BusinessLayer.CLS_Template With {.Description = dq.BookName, .Version = "1.0.0.0", .Fields = Fields})
+        End Function
     End Class
 End Namespace

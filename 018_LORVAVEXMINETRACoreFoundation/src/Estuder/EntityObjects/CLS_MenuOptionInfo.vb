@@ -281,5 +281,11 @@ Public Class CLS_MenuOptionInfo
         End Set
     End Property
 
+    ''' <summary>
+    ''' The unique code an installer gives the option (AuditaNET's sets it with the menu item's UniqueName, which is
+    ''' the one stored).
+    ''' </summary>
+    Public Property Clave As String = String.Empty
+
 End Class
 End Namespace

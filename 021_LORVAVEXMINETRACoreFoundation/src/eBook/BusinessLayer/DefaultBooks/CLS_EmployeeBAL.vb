@@ -49,5 +49,22 @@ Namespace eBook.BusinessLayer.DefaultBooks
                 Return Record(String.Format("{0} = @p0", Column("NumEmpleado")), NumEmpleado)
             End Function
         End Class
+        ''' <summary>
+        ''' The default subset of the employees (code eSubsetEmpleados) over the book itself; the one stored under that
+        ''' code when it exists, Nothing while the book does not.
+        ''' </summary>
+        Public Function GetOrCreateDefaultSubset() As CLS_SubsetInfo
+            Const SubsetCode As String = "eSubsetEmpleados"
+            Dim SubSetBAL As New InternalBooks.CLS_SubSet() With {.ConnectionString = ConnectionString}
+            Dim SubSet As CLS_SubsetInfo = SubSetBAL.GetSubSetConfiguration(SubsetCode)
+            If SubSet IsNot Nothing Then Return SubSet
+            Dim BookId As Integer = New CLS_Book() With {.ConnectionString = ConnectionString}.GetId(BookName)
+            If BookId <= 0 Then Return Nothing
+            SubSet = New CLS_SubsetInfo() With {.AllowEdit = True, .AllowDelete = True, .Code = SubsetCode, .DisplayExcelButton = True, .DisplayPreviewButton = True,
+                .SourceId = BookId, .AllowEditOnGrid = True, .SourceType = CLS_SubsetInfo.eSubSetSourceType.BOOK, .Title = "Empleados"}
+            SubSet.Id = SubSetBAL.Save(SubSet)
+            Return SubSet
+        End Function
+
     End Class
 End Namespace
