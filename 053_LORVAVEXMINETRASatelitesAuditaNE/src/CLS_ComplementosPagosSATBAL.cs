@@ -258,6 +258,33 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             this.m_ComplementosPagosSATDAL.CheckFieldsPagosTrasladoSAT();
         }
         #endregion
+
+        /// <summary>
+        /// Brings the SAT payments books' columns up to date: the tax type and rate as text (exempt values) and the
+        /// additional columns of the payments, related documents, withholdings and transfers.
+        /// </summary>
+        public void AlterFieldsPagos()
+        {
+            AlterTipoFactorANDTasaOCuota();
+            CheckFieldsPagosPagosSAT();
+            CheckFieldsDoctoRelacionadoSAT();
+            CheckFieldsPagosRetencionSAT();
+            CheckFieldsPagosTrasladoSAT();
+        }
+
+        /// <summary>
+        /// The structure of the SAT payments' totals book (BookName7) with the totals columns the loader fills
+        /// (CLS_LoaderDataSet, table ComplementosPagosTotales).
+        /// </summary>
+        public LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure GetBookStructure7(string AssemblyName)
+        {
+            string[] columns = { "TotalRetencionesIVA", "TotalRetencionesISR", "TotalRetencionesIEPS", "TotalTrasladosBaseIVA16", "TotalTrasladosImpuestoIVA16", "TotalTrasladosBaseIVA8", "TotalTrasladosImpuestoIVA8", "TotalTrasladosBaseIVA0", "TotalTrasladosImpuestoIVA0", "TotalTrasladosBaseIVAExento", "MontoTotalPagos", "OperacionId" };
+            LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection fields = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection();
+            foreach (string column in columns)
+                fields.Add(new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields { Coord_X = 5, Coord_Y = 20 * (fields.Count + 1), Description = column, FieldName = column, FieldType = "", Length = 50, Letter = string.Empty, SectionType = 'E', TabIndex = 1, Width = 112, Documentation = column });
+            var book = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo { Description = BookName7, IsForModule = true, Name = BookName7, ModuleName = Modulo };
+            return new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure(AssemblyName, book, "", new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template { Description = BookName7, Fields = fields, Version = _Version });
+        }
     }
 
 }

@@ -1,7 +1,5 @@
 using System.Collections.Generic;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
-using LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
@@ -58,18 +56,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         public int GetOrCreateReportReporteNominasImportadasSAT()
         {
             const string reportName = "NominasImportadasSAT";
-            string tableName = new CLS_MAESTRA().GetHeaderTableName(BookNameSAT);
+            string tableName = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(BookNameSAT);
             CLS_ReportBAL reportBAL = new CLS_ReportBAL();
-            CLS_ReportInfo reportInfo = reportBAL.GetReport(reportName);
+            LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo reportInfo = reportBAL.GetReport(reportName);
             if (reportInfo == null || reportInfo.Id <= 0)
-                reportInfo = new CLS_ReportInfo();
+                reportInfo = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo();
             reportInfo.Name = reportName;
             reportInfo.Description = "Nóminas importadas del SAT.";
-            reportInfo.ReportType = CLS_ReportInfo.eReportType.SQL;
+            reportInfo.ReportType = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.SQL;
             reportInfo.SQLStatement = string.Format("SELECT * FROM {0} WHERE NUM_DOC > 0", tableName);
             int currentReportId = 0;
             if (reportInfo.ActualizarPorChk)
-                currentReportId = reportBAL.Save(reportInfo, new List<CLS_ReportQuestionInfo>());
+                currentReportId = reportBAL.Save(reportInfo, new List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo>());
             if (reportInfo.Id > 0)
                 currentReportId = reportInfo.Id;
             return currentReportId;

@@ -634,5 +634,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ((System.Drawing.Bitmap)(ResourceManager.GetObject("auditanetICON", resourceCulture)));
             }
         }
+        internal static string script_gMaestraSAT_NUM_DOCs {
+            get {
+                return ResourceManager.GetString("script_gMaestraSAT_NUM_DOCs", resourceCulture);
+            }
+        }
     }
 }

@@ -1,6 +1,3 @@
-using System.Linq;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
-using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using SATProcessCore.DataLayer;
 using SATProcessCore.EntityObjects;
 
@@ -55,21 +52,24 @@ namespace SATProcessCore.BusinessLayer
         /// The structure of the configuration book (SATBrowserConfig) with the columns the data class reads and
         /// writes, for the installers that create the books.
         /// </summary>
-        public CLS_BookStructure GetBookStructure(string AssemblyName)
+        public LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure GetBookStructure(string AssemblyName)
         {
             string[] texts = { "dirfacEmitidas", "dirfacRecibidas", "dirRetEmitidas", "dirRetRecibidas", "TipoFecha", "dirImport", "dirProcessed", "dirError", "FormatOutputName", "IDProyZalbeno", "DownloadZipPath", "OutputPath" };
             string[] flags = { "importClient", "importProduct", "importSupplier", "importSupplierProduct", "importTrabajador", "importTrabajadorProduct", "MostrarImpuestos", "MostrarImpuestosSum", "MostrarImpuestosDet", "ImportarZalbeno", "TryMonth", "VisualizarInmediatamente", "ForceAnalysis", "LimpiarBitacora", "VisualizarResumen" };
             string[] numbers = { "IntervalDays", "PartDay1", "PartDay2", "frecuenciaDescarga", "descargaAutomatica", "ImportacionAutomatica", "MonitorAutomatico", "TypeBackupZip", "DiasAntiguedad" };
-            CLS_Template_Field_Collection fields = new CLS_Template_Field_Collection();
-            int y = 5;
-            foreach (var column in texts.Select(n => new { n, t = "TEXTO", l = 4000 }).Concat(flags.Select(n => new { n, t = "SINO", l = 1 })).Concat(numbers.Select(n => new { n, t = "NUMERO", l = 10 })).Concat(new[] { new { n = "ContrasenaSAT", t = "CLAVE", l = 250 } }))
+            var fields = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection();
+            void AddFields(string[] names, string type, int length)
             {
-                fields.Add(new CLS_Template_Fields { Coord_X = 5, Coord_Y = y, Description = column.n, FieldName = column.n, FieldType = column.t, Length = column.l, Width = 300, SectionType = 'E', TabIndex = y / 20 + 1 });
-                y += 20;
+                foreach (string name in names)
+                    fields.Add(new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields { Coord_X = 5, Coord_Y = 5 + 20 * fields.Count, Description = name, FieldName = name, FieldType = type, Length = length, Width = 300, SectionType = 'E', TabIndex = fields.Count + 1 });
             }
-            CLS_BookInfo book = new CLS_BookInfo { Name = CLS_GeneralConfig_DAL.BookName, Description = "Configuración general de AuditaNET.", HeaderTableName = CLS_GeneralConfig_DAL.BookName, ActualFolio = 1, InitialFolio = 1, Status = CLS_BookInfo.eStatus.Active };
-            CLS_Template template = new CLS_Template { Description = CLS_GeneralConfig_DAL.BookName, Version = "1.0.0.0", Fields = fields };
-            return new CLS_BookStructure(AssemblyName, book, "", template);
+            AddFields(texts, "TEXTO", 4000);
+            AddFields(flags, "SINO", 1);
+            AddFields(numbers, "NUMERO", 10);
+            AddFields(new[] { "ContrasenaSAT" }, "CLAVE", 250);
+            var book = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo { Name = CLS_GeneralConfig_DAL.BookName, Description = "Configuración general de AuditaNET.", HeaderTableName = CLS_GeneralConfig_DAL.BookName, ActualFolio = 1, InitialFolio = 1, Status = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo.eStatus.Active };
+            var template = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template { Description = CLS_GeneralConfig_DAL.BookName, Version = "1.0.0.0", Fields = fields };
+            return new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure(AssemblyName, book, "", template);
         }
 
         /// <summary>

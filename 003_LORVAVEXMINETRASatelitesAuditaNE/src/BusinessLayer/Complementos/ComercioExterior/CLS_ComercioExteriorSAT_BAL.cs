@@ -102,5 +102,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Complementos.C
             get { return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.ProgramName; }
         }
         #endregion
+
+        /// <summary>
+        /// Adds to the three foreign-trade books' templates the header fields their structures hold and the
+        /// templates lack (books created by an older installer).
+        /// </summary>
+        public void VerifyFieldsComercioExterior()
+        {
+            foreach (LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure structure in new[] { GetBookStructure(ChkAuditaNET.m_AssemblyName), GetBookStructure2(ChkAuditaNET.m_AssemblyName), GetBookStructure3(ChkAuditaNET.m_AssemblyName) })
+                foreach (LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields field in structure.Template.Fields)
+                    if (field.SectionType == 'E')
+                        LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.EnsureField(structure.Book.Name, field.FieldName, field.Description, field.FieldType, field.Length);
+        }
     }
 }
