@@ -1159,6 +1159,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
         internal static byte[] RPT_Paper14 {
             get {
                 return ((byte[])(ResourceManager.GetObject("RPT_Paper14", resourceCulture)));
+            }
+        }
+        
         internal static string script_gMaestraSAT_NUM_DOCs {
             get {
                 return ResourceManager.GetString("script_gMaestraSAT_NUM_DOCs", resourceCulture);
