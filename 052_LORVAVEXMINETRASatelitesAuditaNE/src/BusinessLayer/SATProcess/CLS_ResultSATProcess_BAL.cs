@@ -1,6 +1,11 @@
+using System.Data;
+using LORVAVEX.EVRERA.BusinessLayer;
+using LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer;
+using LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 {
@@ -24,6 +29,26 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         public CLS_SubsetInfo GetOrCreateDefaultSubset()
         {
             return CLS_SATBookBuilder.GetOrCreateSubset("ResultSATProcess", CLS_ResultSATProcess_DAL.BookName, "Resultados de los procesos del SAT");
+        }
+
+        /// <summary>
+        /// Mails the result of an imported download request (its dates, RFCs and the CFDI imported) through the SMTP
+        /// server of the client configuration: to Email or, when none is given and the mail is not private, to the SMTP
+        /// account itself. Without a configuration or a valid address nothing is sent.
+        /// </summary>
+        public static void sendEmail(string Email, CLS_SolicitudInfo SolicitudInfo, DataTable dtImported, bool bPrivateMail)
+        {
+            CLS_EstuderConfigurationInfo smtp = new CLS_ClientConfiguration().GetConfig();
+            if (smtp == null || SolicitudInfo == null)
+                return;
+            string to = string.IsNullOrWhiteSpace(Email) && !bPrivateMail ? smtp.SmtpLogin : Email;
+            if (string.IsNullOrWhiteSpace(to) || !CLS_Email.IsValidEmailAddress(to))
+                return;
+            string body = string.Format("<p>Solicitud {0} del {1:dd/MM/yyyy} al {2:dd/MM/yyyy}, emisor {3}, receptor {4}: {5} CFDI importados.</p>",
+                SolicitudInfo.IdSolicitud, SolicitudInfo.FechaInicial, SolicitudInfo.FechaFinal, SolicitudInfo.RFCEmisor, SolicitudInfo.RFCReceptor,
+                dtImported == null ? 0 : dtImported.Rows.Count);
+            CLS_Email.SendEmailMessage(smtp.SmtpServer, smtp.SmtpPort, smtp.SmtpLogin, smtp.SmtpPass, smtp.SmtpLogin,
+                Properties.Resources.ProgramName, new[] { to }, "Resultado de la solicitud de descarga", body);
         }
     }
 }
