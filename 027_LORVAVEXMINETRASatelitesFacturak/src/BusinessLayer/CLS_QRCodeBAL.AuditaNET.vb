@@ -7,10 +7,10 @@ Namespace BusinessLayer
         ''' (not the company, as in the overload without it); the exchange rate, CFDI version and seal don't enter the
         ''' verification expression. Returns the stored row's Id.
         ''' </summary>
-        Public Function BuildAndInsertQRCode(ByVal BookId As Integer, ByVal Id As Integer, ByVal Total As Decimal, ByVal TipoDeCambio As Decimal,
+        Public Function BuildAndInsertQRCode(ByVal BookId As Integer, ByVal Id As Integer, ByVal Total As Double, ByVal TipoDeCambio As Double,
                                              ByVal VersionCFDI As String, ByVal SelloCFD As String, ByVal RfcEmisor As String, ByVal RfcReceptor As String,
                                              ByVal UUID As String, ByVal Direction As Integer) As Integer
-            Return InsertQRCode(BookId, Id, CType(Direction, CLS_ComprobanteInfo.eCFDDirection), RfcEmisor, RfcReceptor, Total, UUID)
+            Return InsertQRCode(BookId, Id, CType(Direction, CLS_ComprobanteInfo.eCFDDirection), RfcEmisor, RfcReceptor, CDec(Total), UUID)
         End Function
 
         ''' <summary>Deletes the QR codes of several records of the book, their Ids comma-joined as the reports take them; 1 when every delete ran.</summary>
