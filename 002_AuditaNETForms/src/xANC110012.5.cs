@@ -319,7 +319,7 @@ namespace AuditaNET.Forms
             this.ctrL_GeneralAgrupacion1.Name = "ctrL_GeneralAgrupacion1";
             this.ctrL_GeneralAgrupacion1.Size = new System.Drawing.Size(493, 401);
             this.ctrL_GeneralAgrupacion1.TabIndex = 0;
-            this.ctrL_GeneralAgrupacion1.FocuserRowChanged += new LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones.FocuserRowChangedEventHandler(this.ctrL_GeneralAgrupacion1_FocuserRowChanged);
+            this.ctrL_GeneralAgrupacion1.FocuserRowChanged += new LORVAVEX.MINETRA.Satelites.Guardata.CTRL_GeneralAgrupaciones.FocuserRowChangedEventHandler(this.ctrL_GeneralAgrupacion1_FocuserRowChanged);
             // 
             // ImportGrid2Control1
             // 

@@ -206,7 +206,7 @@ namespace AuditaNET.Forms
         private DevExpress.XtraEditors.TextEdit TotalPagtextEdit;
         private DevExpress.XtraEditors.SimpleButton QuitFilterssimpleButton;
         private DevExpress.XtraEditors.PanelControl panelControl1;
-        private LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones_AltoVolumen ctrL_GeneralAgrupacion1;
+        private AuditaNET.Controls.CTRL_GeneralAgrupacion ctrL_GeneralAgrupacion1;
         private DevExpress.XtraBars.BarButtonItem Export2Excelday4FilebarButtonItem;
         private DevExpress.XtraBars.BarButtonItem MasiveExportationbarButtonItem;
         private DevExpress.XtraBars.BarSubItem barSubItem1;

@@ -1290,7 +1290,7 @@ namespace AuditaNET.Forms
         private DevExpress.XtraGrid.GridControl gridControl1;
         private DevExpress.XtraGrid.Views.Grid.GridView gridView1;
         private AuditaNET.Controls.CTRL_GeneralAgrupacion ctrL_GeneralAgrupacion;
-        private LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
+        private LORVAVEX.MINETRA.Satelites.Guardata.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
         private DevExpress.XtraGrid.Columns.GridColumn OrigengridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn TipoComprobantegridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn SeriegridColumn;

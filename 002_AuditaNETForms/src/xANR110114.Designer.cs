@@ -702,7 +702,7 @@ namespace AuditaNET.Forms
         private DevExpress.XtraGrid.Columns.GridColumn TotalgridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn EstatusSATgridColumn;
         
-        private LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
+        private LORVAVEX.MINETRA.Satelites.Guardata.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
         private DevExpress.XtraBars.Ribbon.RibbonPage ToolsribbonPage;
         private DevExpress.XtraBars.Ribbon.RibbonPageGroup ViewersribbonPageGroup;
         private DevExpress.XtraBars.Ribbon.RibbonPageGroup OptionsribbonPageGroup;

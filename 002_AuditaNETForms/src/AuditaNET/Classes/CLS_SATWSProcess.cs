@@ -15,7 +15,10 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
 
+using AuditaNET.Authenticator;
+using AuditaNET.Downloader;
 using AuditaNET.Requester;
+using AuditaNET.Verifier;
 using SOAP = ConnectorSATCore.BusinessLayer.CLS_WebService.SOAP;
 using System.Linq;
 
