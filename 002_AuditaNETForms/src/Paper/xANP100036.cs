@@ -11,8 +11,6 @@ using System.Windows.Forms;
 using ClosedXML.Excel;
 using Microsoft.Office.Interop.Excel;
 using LORVAVEX.MINETRA.WinForms.Common;
-using Application = System.Windows.Forms.Application;
-using MessageBox = System.Windows.Forms.MessageBox;
 using OpenFileDialog = System.Windows.Forms.OpenFileDialog;
 
 namespace AuditaNET.Forms.Paper
