@@ -993,7 +993,7 @@ namespace AuditaNET.Forms
 
         private void ExportExcelbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
         }
 
         private void PrintPreviewbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)

@@ -398,7 +398,7 @@ namespace AuditaNET.Forms
                         }
 
                         var tempFile = System.IO.Path.Combine(temp, attachInfo.FileName);
-                        CLS_FileAccess.WriteFile(tempFile, attachInfo.FileData);
+                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(tempFile, attachInfo.FileData);
 
                         System.Diagnostics.Process process = new System.Diagnostics.Process();
                         process.StartInfo.FileName = tempFile;
@@ -626,7 +626,7 @@ namespace AuditaNET.Forms
                                         {
                                             if (attachInfo.Id > 0)
                                             {
-                                                CLS_FileAccess.WriteFile(fileName, attachInfo.FileData);
+                                                LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(fileName, attachInfo.FileData);
                                                 // The log entry names the file as Serie and Folio
                                                 // with an .xml extension, although a PDF is written.
                                                 CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
@@ -818,7 +818,7 @@ namespace AuditaNET.Forms
         /// </summary>
         private void ExportExcelbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
         }
         private void PrintPreviewbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {

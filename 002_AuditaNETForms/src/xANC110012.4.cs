@@ -207,7 +207,7 @@ namespace AuditaNET.Forms
 
 									if (oFileAttach != null && oFileAttach.Id > 0)
 									{
-										CLS_FileAccess.WriteFile(sPathFile, oFileAttach.FileData);
+										LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(sPathFile, oFileAttach.FileData);
 										// The log entry names the file as Serie followed by Folio
 										// with an ".xml" suffix, even though a PDF is written.
 										CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", oMaestra.Serie, oMaestra.Folio), "", 0, "Descarga OK", oMaestra.TipoComprobante, "");
@@ -386,7 +386,7 @@ namespace AuditaNET.Forms
 				{
 					IsCancelledGridColumn.Visible = true;
 				}
-                CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+                LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
 				if (!IsVisible)
 				{
 					IsCancelledGridColumn.Visible = false;

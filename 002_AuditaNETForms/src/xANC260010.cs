@@ -1246,7 +1246,7 @@ namespace AuditaNET.Forms
                                     // skipped without a message.
                                     if (FileInfo != null && FileInfo.Id > 0)
                                     {
-                                        CLS_FileAccess.WriteFile(fileNameWithPath, FileInfo.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(fileNameWithPath, FileInfo.FileData);
 
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", gMaestraInfo.Serie + gMaestraInfo.Folio + ".xml", "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
                                     }
@@ -1338,7 +1338,7 @@ namespace AuditaNET.Forms
 
                 try
                 {
-                    CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
                 }
                 catch (Exception ex)
                 {

@@ -887,7 +887,7 @@ namespace AuditaNET.Forms
 									fInfo = new CLS_FileAttach().GetFileAttach(gInfo.IdPDF, true);
 									if (fInfo != null && fInfo.Id > 0)
 									{
-										CLS_FileAccess.WriteFile(destinationPdf, fInfo.FileData);
+										LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(destinationPdf, fInfo.FileData);
 										CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gInfo.Serie, gInfo.Folio), "", 0, "Descarga OK", gInfo.TipoComprobante, "");
 									}
 								}
@@ -959,7 +959,7 @@ namespace AuditaNET.Forms
 				bEnableEvents = false;
 				try
 				{
-					CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+					LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
 				}
 				catch (Exception ex)
 				{ MessageBox.Show(string.Format("ExportExcelbarButtonItem_ItemClick: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning); }

@@ -1233,7 +1233,7 @@ namespace AuditaNET.Forms
 
                 try
                 {
-                    CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
                 }
                 catch (Exception exc)
                 {

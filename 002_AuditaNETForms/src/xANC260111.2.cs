@@ -595,7 +595,7 @@ namespace AuditaNET.Forms
                                     // no message is shown for that record.
                                     if((FileAttachInfo != null )&& (FileAttachInfo.Id > 0))
                                     {
-                                        CLS_FileAccess.WriteFile(FinalSavePath, FileAttachInfo.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(FinalSavePath, FileAttachInfo.FileData);
                                         LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.TipoComprobante, "");
                                     }
                                 }
@@ -681,7 +681,7 @@ namespace AuditaNET.Forms
                 {
                     // The export uses the grid control as it is shown, including any filtering and
                     // grouping.
-                    CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
                 }
                 catch (Exception ex)
                 {

@@ -1164,7 +1164,7 @@ namespace AuditaNET.Forms
                                     // the row is skipped silently.
                                     if (ObjFileAttachInfo != null && ObjFileAttachInfo.Id > 0)
                                     {
-                                        CLS_FileAccess.WriteFile(FilePDFToWrite, ObjFileAttachInfo.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(FilePDFToWrite, ObjFileAttachInfo.FileData);
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", eObjectInfo.Serie, eObjectInfo.Folio), "", 0, "Descarga OK", eObjectInfo.TipoComprobante, "");
                                     }
                                 }
@@ -1269,7 +1269,7 @@ namespace AuditaNET.Forms
         /// </summary>
         private void ExportExcelbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(this.ImportGrid2Control1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(this.ImportGrid2Control1);
         }
 
         /// <summary>

@@ -442,7 +442,7 @@ namespace AuditaNET.Forms
                                     FileAttachInfo = new CLS_FileAttach().GetFileAttach(gMaestraInfo.IdPDF, true);
                                     if (FileAttachInfo != null && FileAttachInfo.Id > 0)
                                     {
-                                        CLS_FileAccess.WriteFile(Archivo, FileAttachInfo.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(Archivo, FileAttachInfo.FileData);
 
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
                                     }
@@ -721,7 +721,7 @@ namespace AuditaNET.Forms
             {
                 if (this.NominasGridControl.DataSource != null)
                 {
-                    CLS_Excel.ExportAndOpenExcelFile(NominasGridControl);
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(NominasGridControl);
                 }
             }
             catch (Exception ex)

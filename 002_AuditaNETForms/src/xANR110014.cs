@@ -610,7 +610,7 @@ namespace AuditaNET.Forms
 
         private void ExcelbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
         }
 
         /// <summary>
@@ -1168,7 +1168,7 @@ namespace AuditaNET.Forms
 
                                     if (fileAttach != null && fileAttach.Id > 0)
                                     {
-                                        CLS_FileAccess.WriteFile(reportDestination, fileAttach.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(reportDestination, fileAttach.FileData);
 
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", gMaestra.Serie, gMaestra.Folio), "", 0, "Descarga OK", gMaestra.TipoComprobante, "");
                                     }

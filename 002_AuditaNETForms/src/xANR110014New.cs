@@ -1028,7 +1028,7 @@ namespace AuditaNET.Forms
                 {
                     try
                     {
-                        CLS_Excel.OpenExcelFile(FinalFileName);
+                        LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.OpenExcelFile(FinalFileName);
                     }
                     catch (Exception ex)
                     {
@@ -1506,7 +1506,7 @@ namespace AuditaNET.Forms
                                     fileAttachInfo = fileAttachBal.GetFileAttach(gMaestraInfo.IdPDF, true);
                                     if (fileAttachInfo != null && fileAttachInfo.Id > 0)
                                     {
-                                        CLS_FileAccess.WriteFile(filepath, fileAttachInfo.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filepath, fileAttachInfo.FileData);
 
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0,
                                              "Descarga OK", gMaestraInfo.TipoComprobante, "");

@@ -680,7 +680,7 @@ namespace AuditaNET.Forms
 
         private void ExcelbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
         }
 
         /// <summary>
@@ -1213,7 +1213,7 @@ namespace AuditaNET.Forms
                                     {
                                         if (_fileattachinfo.Id > 0)
                                         {
-                                            CLS_FileAccess.WriteFile(pdfPath, _fileattachinfo.FileData);
+                                            LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(pdfPath, _fileattachinfo.FileData);
                                             //Registro en la bitacora
                                             CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", m_gMaestraInfo.Serie, m_gMaestraInfo.Folio), "", 0, "Descarga OK", m_gMaestraInfo.TipoComprobante, "");
                                         }

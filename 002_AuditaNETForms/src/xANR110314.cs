@@ -673,7 +673,7 @@ namespace AuditaNET.Forms
 
         private void ExcelbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {            
-            CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
         }
 
         private void RPTbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
@@ -1216,7 +1216,7 @@ namespace AuditaNET.Forms
                                         {
                                             if (fileInfo.Id > 0)
                                             {
-                                                CLS_FileAccess.WriteFile(filePath, fileInfo.FileData);
+                                                LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filePath, fileInfo.FileData);
 
                                                 CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio),
                                                     "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");

@@ -747,7 +747,7 @@ namespace AuditaNET.Forms
         /// <param name="e">Argumentos del Evento.</param>
         private void ExportarbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(this.ResultgridControl);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(this.ResultgridControl);
         }
 
         /// <summary>

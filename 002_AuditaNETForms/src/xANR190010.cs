@@ -385,7 +385,7 @@ namespace AuditaNET.Forms
 
             try
             {
-                path = CLS_FileAccess.PerformSaveFileDialog("Guardar Excel", "Excel (2010) (.xls)|*.xls", ".xls");
+                path = LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_FileAccess.PerformSaveFileDialog("Guardar Excel", "Excel (2010) (.xls)|*.xls", ".xls");
 
                 if (!string.IsNullOrEmpty(path))
                 {
@@ -409,7 +409,7 @@ namespace AuditaNET.Forms
 
             try
             {
-                path = CLS_FileAccess.PerformSaveFileDialog("Guardar Excel", "Excel (2010) (.xls)|*.xls", ".xls");
+                path = LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_FileAccess.PerformSaveFileDialog("Guardar Excel", "Excel (2010) (.xls)|*.xls", ".xls");
 
                 if (!string.IsNullOrEmpty(path))
                 {
@@ -837,7 +837,7 @@ namespace AuditaNET.Forms
 
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWSPLASH", MssgGral = "Por favor, espere un momento", MssgDet = "Exportando registros" });
 
-                CLS_Excel.Save2ExcelFile(tmpDataTableEncabezados, path);
+                LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.Save2ExcelFile(tmpDataTableEncabezados, path);
 
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
 
@@ -927,7 +927,7 @@ namespace AuditaNET.Forms
 
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWSPLASH", MssgGral = "Por favor, espere un momento", MssgDet = "Exportando registros" });
 
-                CLS_Excel.Save2ExcelFile(tmpDataTableEncabezados, path);
+                LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.Save2ExcelFile(tmpDataTableEncabezados, path);
 
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
 
@@ -1052,7 +1052,7 @@ namespace AuditaNET.Forms
                 }
                 else
                 {
-                    var excelData = CLS_Excel.GetExcelData(path);
+                    var excelData = LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.GetExcelData(path);
                     if (excelData != null && excelData.Tables.Count > 0)
                     {
                         string uuids = string.Empty;
@@ -1363,7 +1363,7 @@ namespace AuditaNET.Forms
         {
             try
             {
-                string FilePath = CLS_FileAccess.PerformOpenFileDialog("Cargar archivos", "Archivo txt (*.txt)|*.txt|Archivo Excel (*.xls)|*.xls", ".txt");
+                string FilePath = LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_FileAccess.PerformOpenFileDialog("Cargar archivos", "Archivo txt (*.txt)|*.txt|Archivo Excel (*.xls)|*.xls", ".txt");
 
                 if (!string.IsNullOrWhiteSpace(FilePath))
                 {

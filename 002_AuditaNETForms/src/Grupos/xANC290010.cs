@@ -50,7 +50,7 @@ namespace AuditaNET.Forms.Grupos
 
         private void ExportarExcelBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(GridControl1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControl1);
         }
 
         private void BusquedaGrupoBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
@@ -291,7 +291,7 @@ namespace AuditaNET.Forms.Grupos
                             _NewImagePath = Path.Combine(_PathTemp, _CurrentPDF.FileName);
 
                             //Grabo el archivo
-                            CLS_FileAccess.WriteFile(_NewImagePath, _CurrentPDF.FileData);
+                            LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(_NewImagePath, _CurrentPDF.FileData);
 
                             //Abro el archivo
                             Process process = new Process();

@@ -575,9 +575,9 @@ namespace AuditaNET.Forms.SATProcess
                 this.FormNameBarStaticItem.Caption = this.Name;
 
                 CLS_CompaniaBAL companiaBal = new CLS_CompaniaBAL();
-                AuditaNET.Classes.CLS_SATProcess.CompanyInfo = companiaBal.GetCompaniaInfo();
+                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.CompanyInfo = companiaBal.GetCompaniaInfo();
                 bool result = true;
-                if (AuditaNET.Classes.CLS_SATProcess.CompanyInfo == null)
+                if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.CompanyInfo == null)
                     result = false;
 
                 if (!result)
@@ -589,13 +589,13 @@ namespace AuditaNET.Forms.SATProcess
                 }
 
                 CLS_GeneralConfig_BAL generalConfigBal = new CLS_GeneralConfig_BAL();
-                AuditaNET.Classes.CLS_SATProcess.GeneralConfig = generalConfigBal.GetGeneralConfigInfo();
+                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig = generalConfigBal.GetGeneralConfigInfo();
                 result = true;
-                if (AuditaNET.Classes.CLS_SATProcess.GeneralConfig == null) result = false;
+                if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig == null) result = false;
                 // If GeneralConfig is null, this line throws, and the catch closes the form
                 // without any message.
-                if (AuditaNET.Classes.CLS_SATProcess.GeneralConfig.Id <= 0) result = false;
-                if (string.IsNullOrEmpty(AuditaNET.Classes.CLS_SATProcess.GeneralConfig.ContrasenaSAT)) result = false;
+                if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.Id <= 0) result = false;
+                if (string.IsNullOrEmpty(LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.ContrasenaSAT)) result = false;
 
                 if (!result)
                 {
@@ -607,7 +607,7 @@ namespace AuditaNET.Forms.SATProcess
 
 
                 this.CompanyLabelControl.Text = string.Format(this.CompanyLabelControl.Text,
-                    AuditaNET.Classes.CLS_SATProcess.CompanyInfo.Rfc, AuditaNET.Classes.CLS_SATProcess.CompanyInfo.RazonSocial);
+                    LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.CompanyInfo.Rfc, LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.CompanyInfo.RazonSocial);
 
                 this.InitialDateEdit.EditValue = DateTime.Today;
                 this.FinalDateEdit.EditValue = DateTime.Today;
