@@ -1213,7 +1213,7 @@ namespace AuditaNET.Forms {
                         this.WorkerProductCheckEdit.Checked = this.generalConfig.AutoImportTrabajadorProduct;
                     }
 
-                    CLS_Book book = new CLS_Book();
+                    LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book book = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
                     string s = book.GetBook("gComprobanteSATENC").HeaderTableName;
                     this.gMaestraBookInfo = book.GetBook("gMaestraSAT");
                     this.BookInfoIT = book.GetBook("Aud_ImpuestosTraslados");

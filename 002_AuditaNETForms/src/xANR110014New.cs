@@ -1502,7 +1502,7 @@ namespace AuditaNET.Forms
                                 {
 
                                     var fileAttachInfo = new CLS_FileAttachInfo();
-                                    var fileAttachBal = new CLS_FileAttach();
+                                    var fileAttachBal = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach();
                                     fileAttachInfo = fileAttachBal.GetFileAttach(gMaestraInfo.IdPDF, true);
                                     if (fileAttachInfo != null && fileAttachInfo.Id > 0)
                                     {

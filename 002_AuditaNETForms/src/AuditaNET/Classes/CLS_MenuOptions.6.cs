@@ -743,7 +743,7 @@ namespace AuditaNET.Classes
         /// <param name="ParameterList">Parametros para el start automatico.</param>
         private void performEnvioSolicitud(List<String> ParameterList)
         {
-            var frm_xANC340010 = new xANC340010();
+            var frm_xANC340010 = new AuditaNET.Forms.SATWSProcess.xANC340010();
             // The choice between automatic and manual start depends on the m_ParameterList field,
             // not on the argument. Only the argument is passed to the form.
             if (m_ParameterList != null && m_ParameterList.Count > 0)
