@@ -101,6 +101,14 @@ namespace AuditaNET.Forms
         }
     }
 
+    /// <summary>Grouping of the CFDI selected in the CFDI windows (their grouping button): opens with the selection.</summary>
+    public class xANC140010 : eBookGeneralRibbonForm
+    {
+        public List<CLS_gMaestraInfo> gMaestraInfoList { get; set; }
+        public xANC110012.GeneralSettings CurrentSettings { get; set; }
+        public xANC110010_MISATIX.GeneralSettings CurrentSettings_Misatix { get; set; }
+    }
+
     /// <summary>Monitor of the SAT web-service requests (ANCN).</summary>
     public class xANC350010 : eBookGeneralRibbonForm
     {
