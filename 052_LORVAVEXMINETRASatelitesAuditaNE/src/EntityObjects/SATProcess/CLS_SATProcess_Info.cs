@@ -36,5 +36,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess
         public int RetryImportReceived { get; set; }
         public string CFDIStatus { get; set; }
         public string CancellationStatus { get; set; }
+        /// <summary>The process's comment (the SATProcess table's Comments column): its error, or why it stopped.</summary>
+        public string Comments { get; set; }
     }
 }
