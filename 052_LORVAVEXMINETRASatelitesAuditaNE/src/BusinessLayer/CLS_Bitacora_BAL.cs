@@ -72,5 +72,25 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             return dq.Insert(BitacoraInfo);
         }
+
+        /// <summary>
+        /// One entry of the SAT log from the windows' events (an XML downloaded, a report published...), by the signed-in
+        /// user, now, in the log of the signed-in project's book.
+        /// </summary>
+        public static int pushBitacoraSAT(string Evento, string FileName, string FullFileName, int IdgMaestra, string Message, string Origen, string XML)
+        {
+            return new CLS_Bitacora_BAL().Save(new Facturak.Entity.CLS_BitacoraInfo()
+            {
+                FechaDeEvento = System.DateTime.Now,
+                Evento = Evento,
+                Usuario = LORVAVEX.EVRERA.GLOBAL.gUsuario == null ? "Desconocido" : LORVAVEX.EVRERA.GLOBAL.gUsuario.Login,
+                FileName = FileName,
+                FullFileName = FullFileName,
+                IdgMaestra = IdgMaestra,
+                Message = Message,
+                Origen = Origen,
+                XML = XML
+            });
+        }
     }
 }
