@@ -182,7 +182,7 @@ namespace AuditaNET.Forms
                 VerACBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
                 DescargarACBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
                 VerPDFBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Always;
-                LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo guardataGeneralConfig =  new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL().GetGeneralConfig();
+                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo guardataGeneralConfig =  new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL().GetGeneralConfig();
                 CurrentSettings = new xANC110012.GeneralSettings
                 {
                     SatelliteName = "GUARDATA"

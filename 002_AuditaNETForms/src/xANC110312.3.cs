@@ -499,7 +499,7 @@ namespace AuditaNET.Forms
                 if (CurrentSettings.SatelliteName.ToString() == "GUARDATA")
                 {
                     LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL cLS_GeneralConfigBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL();
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo cLS_GeneralConfigInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo();
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo cLS_GeneralConfigInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo();
                     cLS_GeneralConfigInfo = cLS_GeneralConfigBAL.GetGeneralConfig();
                     if (cLS_GeneralConfigInfo.TipoFecha == "Fecha de Facturación")
                     {

@@ -723,7 +723,7 @@ namespace AuditaNET.Forms
                         PagosBAL = new CLS_ComplementosPagosBAL();
 
                         // Nombre del Formato de Exportación
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo genConfig = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL().GetGeneralConfig();
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo genConfig = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL().GetGeneralConfig();
                         OutputNameFormat = genConfig.ExportNameFormat;
 
                         // Establecer Reportes a Utilizar

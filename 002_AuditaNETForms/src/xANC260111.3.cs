@@ -300,7 +300,7 @@ namespace AuditaNET.Forms
         private void ActDesButton()
         {
             LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL m_GeneConfigBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL();
-            LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo ConfigEnt = m_GeneConfigBAL.GetGeneralConfig();
+            LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo ConfigEnt = m_GeneConfigBAL.GetGeneralConfig();
             if (ConfigEnt != null)
             {
                 // A non-zero ImportSource disables viewing and downloading XML and PDF and the
