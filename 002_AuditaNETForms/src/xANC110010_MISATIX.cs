@@ -213,7 +213,7 @@ namespace AuditaNET.Forms
                 VerPDFBarButtonItem.Visibility = BarItemVisibility.Never;
 
 
-                var g_confInfo = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                var g_confInfo = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                 GeneralSettings _Settings = new GeneralSettings();
                 _Settings.SatelliteName = "AUDITANET";
                 _Settings.IdZalbeno = !string.IsNullOrEmpty(g_confInfo.IDProyZalbeno) ? g_confInfo.IDProyZalbeno : "0";

@@ -260,7 +260,7 @@ namespace AuditaNET.Forms
 
             if (CurrentSatellite == SatelliteType.AuditaNET)
             {
-                var _IConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                var _IConfig = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                 CurrentSettings = new xANC110012.GeneralSettings
                 {
                     SatelliteName = "AUDITANET",

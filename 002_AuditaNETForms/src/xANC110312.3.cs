@@ -485,7 +485,7 @@ namespace AuditaNET.Forms
                 // empty.
                 if (CurrentSettings.SatelliteName.ToString() == "AUDITANET")
                 {
-                    LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL CLS_CFG = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+                    SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL CLS_CFG = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL();
 
                     if (CLS_CFG.GetGeneralConfigInfo().TipoFecha == "Fecha de Facturación")
                     {

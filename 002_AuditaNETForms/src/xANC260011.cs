@@ -480,7 +480,7 @@ namespace AuditaNET.Forms
                         m_gMaestraBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL();
                         PagosBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_ComplementosPagosSATBAL();
 
-                        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info generalConfigInfo = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info generalConfigInfo = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                         this.OutputNameFormat = generalConfigInfo.FormatOutputName;
 
                         this.ReportNameComprobante = "GetComprobantesSAT";

@@ -750,7 +750,7 @@ namespace AuditaNET.Forms
                         PagosBAL = new CLS_ComplementosPagosSATBAL();
 
                         // Nombre del Formato de Exportación
-                        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info auditaConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info auditaConfig = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                         OutputNameFormat = auditaConfig.FormatOutputName;
 
                         // Establecer Reportes a Utilizar

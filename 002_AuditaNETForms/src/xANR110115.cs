@@ -335,7 +335,7 @@ namespace AuditaNET.Forms
                     this.SetProgramMessage("Cargando información");
 
                     //Obtenemos la configuración general
-                    LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL bsGeneralConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+                    SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL bsGeneralConfig = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL();
                     // GeneralConfigInfo must be loaded here. The XML download reads its
                     // FormatOutputName to build file names.
                     this.GeneralConfigInfo = bsGeneralConfig.GetGeneralConfigInfo();
