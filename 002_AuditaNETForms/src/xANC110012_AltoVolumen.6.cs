@@ -334,7 +334,7 @@ namespace AuditaNET.Forms
         /// </summary>
         private void MasiveExportationRFbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            using (Utilerias.xANU100010EMv2 frmEEM = new Utilerias.xANU100010EMv2())
+            using (Utilerias.xANU100010EM frmEEM = new Utilerias.xANU100010EM())
             {
                 bool cli = false, pro = false, nom = false;
                 string _frmOrigen = string.Empty, _frmTipoComprobante = string.Empty;

@@ -278,7 +278,7 @@ namespace AuditaNET.Forms.Talvatec
 
                             if (gMaestraInfo != null)
                             {
-                                using (AuditaNET.Forms.Talvatec.xANV100010 Frm = new AuditaNET.Forms.Talvatec.xANV100010())
+                                using (AuditaNET.Forms.xANV100010 Frm = new AuditaNET.Forms.xANV100010())
                                 {
                                     Frm.gMaestraInfo = gMaestraInfo;
                                     Frm.ShowDialog();
