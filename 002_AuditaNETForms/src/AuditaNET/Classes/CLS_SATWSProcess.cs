@@ -430,7 +430,7 @@ namespace AuditaNET.Classes
                     /*****************************************************************************************/
                     if (TResult == null) throw new Exception("No se obtuvo la respuesta de la verificación");
 
-                    List<CLS_PaqueteInfo> _ListPaquetes = new List<CLS_PaqueteInfo>();
+                    List<ConnectorSATCore.EntityObjects.Interfaces.IPaquete> _ListPaquetes = new List<ConnectorSATCore.EntityObjects.Interfaces.IPaquete>();
                     if (TResult.IdsPaquetes != null)
                     {
                         foreach (var iPaquete in TResult.IdsPaquetes)
@@ -497,7 +497,7 @@ namespace AuditaNET.Classes
 
                     // Each package id becomes a CLS_PaqueteInfo. A null IdsPaquetes gives an empty
                     // list, not null.
-                    List<CLS_PaqueteInfo> _ListPaquetes = new List<CLS_PaqueteInfo>();
+                    List<ConnectorSATCore.EntityObjects.Interfaces.IPaquete> _ListPaquetes = new List<ConnectorSATCore.EntityObjects.Interfaces.IPaquete>();
                     if (TResult.IdsPaquetes != null)
                     {
                         foreach (var iPaquete in TResult.IdsPaquetes)
@@ -712,7 +712,7 @@ namespace AuditaNET.Classes
             /// returns an empty CLS_DescargaInfo rather than null, so callers should check RutaZip
             /// or ErrorMssgOutput.
             /// </summary>
-            public static CLS_DescargaInfo DownloadFromSWSATOneByOne(ref CLS_SolicitudInfo SolicitudInfo, string PathDownload, ref string ErrorMssgOutput,CLS_PaqueteInfo iPaquete)
+            public static CLS_DescargaInfo DownloadFromSWSATOneByOne(ref CLS_SolicitudInfo SolicitudInfo, string PathDownload, ref string ErrorMssgOutput,ConnectorSATCore.EntityObjects.Interfaces.IPaquete iPaquete)
             {
                 CLS_DescargaInfo _Result = new CLS_DescargaInfo();
                 try
