@@ -206,7 +206,7 @@ namespace AuditaNET.Forms
         private DevExpress.XtraEditors.TextEdit TotalPagtextEdit;
         private DevExpress.XtraEditors.SimpleButton QuitFilterssimpleButton;
         private DevExpress.XtraEditors.PanelControl panelControl1;
-        private LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones_AltoVolumen ctrL_GeneralAgrupacion1;
+        private AuditaNET.Controls.CTRL_GeneralAgrupacion ctrL_GeneralAgrupacion1;
         private DevExpress.XtraBars.BarButtonItem Export2Excelday4FilebarButtonItem;
         private DevExpress.XtraBars.BarButtonItem MasiveExportationbarButtonItem;
         private DevExpress.XtraBars.BarSubItem barSubItem1;
@@ -260,7 +260,7 @@ namespace AuditaNET.Forms
 
             if (CurrentSatellite == SatelliteType.AuditaNET)
             {
-                var _IConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                var _IConfig = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                 CurrentSettings = new xANC110012.GeneralSettings
                 {
                     SatelliteName = "AUDITANET",

@@ -485,7 +485,7 @@ namespace AuditaNET.Forms
                 // empty.
                 if (CurrentSettings.SatelliteName.ToString() == "AUDITANET")
                 {
-                    LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL CLS_CFG = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+                    SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL CLS_CFG = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL();
 
                     if (CLS_CFG.GetGeneralConfigInfo().TipoFecha == "Fecha de Facturación")
                     {
@@ -499,7 +499,7 @@ namespace AuditaNET.Forms
                 if (CurrentSettings.SatelliteName.ToString() == "GUARDATA")
                 {
                     LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL cLS_GeneralConfigBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL();
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo cLS_GeneralConfigInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo();
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo cLS_GeneralConfigInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo();
                     cLS_GeneralConfigInfo = cLS_GeneralConfigBAL.GetGeneralConfig();
                     if (cLS_GeneralConfigInfo.TipoFecha == "Fecha de Facturación")
                     {

@@ -723,7 +723,7 @@ namespace AuditaNET.Forms
                         PagosBAL = new CLS_ComplementosPagosBAL();
 
                         // Nombre del Formato de Exportación
-                        LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_GeneralConfigInfo genConfig = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL().GetGeneralConfig();
+                        LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo genConfig = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL().GetGeneralConfig();
                         OutputNameFormat = genConfig.ExportNameFormat;
 
                         // Establecer Reportes a Utilizar
@@ -750,7 +750,7 @@ namespace AuditaNET.Forms
                         PagosBAL = new CLS_ComplementosPagosSATBAL();
 
                         // Nombre del Formato de Exportación
-                        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info auditaConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
+                        SATProcessCore.EntityObjects.CLS_GeneralConfig_Info auditaConfig = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().GetGeneralConfigInfo();
                         OutputNameFormat = auditaConfig.FormatOutputName;
 
                         // Establecer Reportes a Utilizar
@@ -1233,7 +1233,7 @@ namespace AuditaNET.Forms
 
                 try
                 {
-                    CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
+                    LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(ImportGrid2Control1);
                 }
                 catch (Exception exc)
                 {

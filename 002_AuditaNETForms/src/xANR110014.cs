@@ -610,7 +610,7 @@ namespace AuditaNET.Forms
 
         private void ExcelbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
+            LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(this.gridControl1);
         }
 
         /// <summary>
@@ -1168,7 +1168,7 @@ namespace AuditaNET.Forms
 
                                     if (fileAttach != null && fileAttach.Id > 0)
                                     {
-                                        CLS_FileAccess.WriteFile(reportDestination, fileAttach.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(reportDestination, fileAttach.FileData);
 
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", gMaestra.Serie, gMaestra.Folio), "", 0, "Descarga OK", gMaestra.TipoComprobante, "");
                                     }
@@ -1290,7 +1290,7 @@ namespace AuditaNET.Forms
         private DevExpress.XtraGrid.GridControl gridControl1;
         private DevExpress.XtraGrid.Views.Grid.GridView gridView1;
         private AuditaNET.Controls.CTRL_GeneralAgrupacion ctrL_GeneralAgrupacion;
-        private LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
+        private LORVAVEX.MINETRA.Satelites.Guardata.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
         private DevExpress.XtraGrid.Columns.GridColumn OrigengridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn TipoComprobantegridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn SeriegridColumn;

@@ -61,7 +61,7 @@ namespace AuditaNET.Forms
         private DevExpress.XtraGrid.Columns.GridColumn FechaFacturaciongridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn TotalgridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn EstatusSATgridColumn;
-        private LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
+        private LORVAVEX.MINETRA.Satelites.Guardata.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
         private DevExpress.XtraBars.Ribbon.RibbonPage ToolsribbonPage;
         private DevExpress.XtraBars.Ribbon.RibbonPageGroup ViewersribbonPageGroup;
         private DevExpress.XtraBars.Ribbon.RibbonPageGroup OptionsribbonPageGroup;
@@ -1028,7 +1028,7 @@ namespace AuditaNET.Forms
                 {
                     try
                     {
-                        CLS_Excel.OpenExcelFile(FinalFileName);
+                        LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.OpenExcelFile(FinalFileName);
                     }
                     catch (Exception ex)
                     {
@@ -1502,11 +1502,11 @@ namespace AuditaNET.Forms
                                 {
 
                                     var fileAttachInfo = new CLS_FileAttachInfo();
-                                    var fileAttachBal = new CLS_FileAttach();
+                                    var fileAttachBal = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach();
                                     fileAttachInfo = fileAttachBal.GetFileAttach(gMaestraInfo.IdPDF, true);
                                     if (fileAttachInfo != null && fileAttachInfo.Id > 0)
                                     {
-                                        CLS_FileAccess.WriteFile(filepath, fileAttachInfo.FileData);
+                                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filepath, fileAttachInfo.FileData);
 
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0,
                                              "Descarga OK", gMaestraInfo.TipoComprobante, "");

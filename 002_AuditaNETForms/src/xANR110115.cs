@@ -335,7 +335,7 @@ namespace AuditaNET.Forms
                     this.SetProgramMessage("Cargando información");
 
                     //Obtenemos la configuración general
-                    LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL bsGeneralConfig = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_GeneralConfig_BAL();
+                    SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL bsGeneralConfig = new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL();
                     // GeneralConfigInfo must be loaded here. The XML download reads its
                     // FormatOutputName to build file names.
                     this.GeneralConfigInfo = bsGeneralConfig.GetGeneralConfigInfo();
@@ -1864,7 +1864,7 @@ namespace AuditaNET.Forms
         private DevExpress.XtraGrid.Columns.GridColumn FechaFacturaciongridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn TotalgridColumn;
         private DevExpress.XtraGrid.Columns.GridColumn EstatusSATgridColumn;
-        private LORVAVEX.MINETRA.Satelites.AuditaNet.WinForms.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
+        private LORVAVEX.MINETRA.Satelites.Guardata.CTRL_GeneralAgrupaciones ctrL_GeneralAgrupaciones;
         private DevExpress.XtraBars.Ribbon.RibbonPage ToolsribbonPage;
         private DevExpress.XtraBars.Ribbon.RibbonPageGroup ViewersribbonPageGroup;
         private DevExpress.XtraBars.Ribbon.RibbonPageGroup OptionsribbonPageGroup;
