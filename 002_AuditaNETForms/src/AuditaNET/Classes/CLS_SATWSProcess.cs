@@ -134,7 +134,7 @@ namespace AuditaNET.Classes
                     SOAP.WsResponseInfo _Wresponse = new SOAP.WsResponseInfo();
                     // ConvertToResponseSAT returns null when there is no usable reply; the next
                     // line turns that null into an error.
-                    AuditaNET.SolicitaDescargaService.RespuestaSolicitudDescMasTercero TResult = ConvertToResponseSAT(_WsInstance.Invoke(ref _Wrequest));
+                    AuditaNET.SolicitaDescargaService.RespuestaSolicitudDescMasTercero TResult = ConvertToResponseSAT(_WsInstance.Invoke(_Wrequest));
 
                     if (TResult == null) throw new Exception("No se obtuvo la respuesta de la solicitud");
                     SolicitudInfo.IdSolicitud = TResult.IdSolicitud;
@@ -449,10 +449,10 @@ namespace AuditaNET.Classes
                         IdSolicitud = SolicitudInfo.IdSolicitud,
                         IdsPaquete = TResult.IdsPaquetes != null ? string.Join("|", TResult.IdsPaquetes) : string.Empty,
                         Paquetes = _ListPaquetes,
-                        EstatusAuditaNET = TResult.EstadoSolicitud
+                        EstatusAuditaNET = (SolicitudSAT.Status)TResult.EstadoSolicitud
                     };
-                    SolicitudInfo.EstatusAuditaNET = (CLS_SolicitudInfo.Estatus)VerificacionInfo.EstatusAuditaNET;
-                    SolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), SolicitudInfo.EstatusAuditaNET);
+                    SolicitudInfo.EstatusAuditaNET = (SolicitudSAT.Status)VerificacionInfo.EstatusAuditaNET;
+                    SolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), SolicitudInfo.EstatusAuditaNET);
                     return VerificacionInfo;                  
                 }
                 catch (Exception ex)
@@ -516,11 +516,11 @@ namespace AuditaNET.Classes
                         IdSolicitud = SolicitudInfo.IdSolicitud,
                         IdsPaquete = TResult.IdsPaquetes != null ? string.Join("|", TResult.IdsPaquetes) : string.Empty,
                         Paquetes = _ListPaquetes,
-                        EstatusAuditaNET = (int)TResult.EstadoSolicitud
+                        EstatusAuditaNET = (SolicitudSAT.Status)TResult.EstadoSolicitud
                     };
-                    SolicitudInfo.EstatusAuditaNET = (CLS_SolicitudInfo.Estatus)VerificacionInfo.EstatusAuditaNET;
+                    SolicitudInfo.EstatusAuditaNET = (SolicitudSAT.Status)VerificacionInfo.EstatusAuditaNET;
                     // Enum.GetName returns null when the number has no matching Estatus member.
-                    SolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), SolicitudInfo.EstatusAuditaNET);
+                    SolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), SolicitudInfo.EstatusAuditaNET);
                     return VerificacionInfo;                  
                 }
                 catch (Exception ex)
@@ -852,7 +852,7 @@ namespace AuditaNET.Classes
             {
                 try
                 {
-                    LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_FIEL_Info.PFX _PFX = new CLS_FIEL_BAL("").GetPfx();
+                    ConnectorSATCore.EntityObjects.CLS_FIEL_Info.PFX _PFX = new CLS_FIEL_BAL("").GetPfx();
                     if (_PFX == null) throw new Exception("No fue posible generar el PFX. Favor de revisar sus archivos de fiel, y que la contraseña sea correcta.");
                     _PFX.SaveToDisk();
                     PasswordPfx = _PFX.Password;
