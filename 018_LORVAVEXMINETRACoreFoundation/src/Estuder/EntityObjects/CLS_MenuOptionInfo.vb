@@ -283,9 +283,9 @@ Public Class CLS_MenuOptionInfo
 
     ''' <summary>
     ''' The unique code an installer gives the option (AuditaNET's sets it with the menu item's UniqueName, which is
-    ''' the one stored).
+    ''' the one stored): a field, as the option's table, which is written from the properties, has no such column.
     ''' </summary>
-    Public Property Clave As String = String.Empty
+    Public Clave As String = String.Empty
 
 End Class
 End Namespace
