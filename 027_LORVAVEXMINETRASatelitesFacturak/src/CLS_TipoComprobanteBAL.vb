@@ -454,6 +454,8 @@ Public Class CLS_TipoComprobanteBAL
 #End Region
 
     Public Sub AlterTableFieldReport()
+        ' The book's columns are those its data class reads and writes, added by its own check.
+        oDao.CheckFields()
         oDao.AlterTableFieldReport()
     End Sub
 

@@ -79,7 +79,7 @@ Public Class CLS_TipoComprobanteDAO
 
 
     ''' <summary>
-    ''' Updates the existing row whose eFO_Id equals TipoInfo.Id. No row is inserted, and an Id that
+    ''' Updates the existing row whose num_doc equals TipoInfo.Id. No row is inserted, and an Id that
     ''' matches no row changes nothing.
     ''' </summary>
     Public Function InsertReportLayout(ByVal TipoInfo As CLS_TipoComprobanteInfo, ByVal StreamReport As String) As Integer
@@ -88,7 +88,7 @@ Public Class CLS_TipoComprobanteDAO
 
             Dim HeadrTable As String = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName("eFact_OperType")
 
-            Dim strSQL As String = String.Format("UPDATE {0} SET eFO_ReportName=@ReportName, eFO_Report=@StreamReport, eFO_ReportType=@ReportType  WHERE  eFO_Id=@TipoOperacion", HeadrTable)
+            Dim strSQL As String = String.Format("UPDATE {0} SET eFO_ReportName=@ReportName, eFO_Report=@StreamReport, eFO_ReportType=@ReportType  WHERE  num_doc=@TipoOperacion", HeadrTable)
             Dim strParams() As String = New String() {"@ReportName", "@StreamReport", "@ReportType", "@TipoOperacion"}
             Dim ReportParams() As Object = New Object() {TipoInfo.ReportName, StreamReport, TipoInfo.ReportType, TipoInfo.Id}
 
@@ -110,7 +110,7 @@ Public Class CLS_TipoComprobanteDAO
             ' ConnectionString.
             Dim HeadrTable As String = New CLS_MAESTRA() With {.ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString.ToString()}.GetHeaderTableName("eFact_OperType")
 
-            Dim tbCfdTypes As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE eFO_Id={1}", HeadrTable, TipoOperacion), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString.ToString)
+            Dim tbCfdTypes As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE num_doc={1}", HeadrTable, TipoOperacion), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString.ToString)
 
             If tbCfdTypes IsNot Nothing AndAlso tbCfdTypes.Rows.Count > 0 Then
                 Dim Row As DataRow = tbCfdTypes.Rows(0)
@@ -134,7 +134,7 @@ Public Class CLS_TipoComprobanteDAO
             ' through the caller's transaction.
             Dim HeadrTable As String = New CLS_MAESTRA() With {.ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString.ToString()}.GetHeaderTableName("eFact_OperType")
 
-            Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE eFO_Id={1}", HeadrTable, TipoOperacion)
+            Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE num_doc={1}", HeadrTable, TipoOperacion)
             ' CType throws InvalidCastException unless ExecuteScalar returns a DataTable.
             Dim tbCfdTypes As DataTable = CType(Transaction.ExecuteScalar(strSQL), DataTable)
 
@@ -216,7 +216,7 @@ Public Class CLS_TipoComprobanteDAO
             Operacion = New CLS_TipoComprobanteInfo
 
             With Operacion
-                If Not IsDBNull(Row.Item("eFO_Id")) Then .Id = CInt(Row.Item("eFO_Id"))
+                If Not IsDBNull(Row.Item("num_doc")) Then .Id = CInt(Row.Item("num_doc"))
                 If Not IsDBNull(Row.Item("eFO_operType")) Then .TipoOperacion = CType(CInt(Row.Item("eFO_operType")), TipoOperacion)
                 .Descripcion = Row.Item("eFO_description").ToString.Trim
 
@@ -327,8 +327,8 @@ Public Class CLS_TipoComprobanteDAO
 
             Dim tbBook As DataTable = MOD_Funciones.GetHeaderTableSchema("eFact_OperType")
 
-            Dim strSQL As String = String.Format("SELECT itmid FROM cofi WHERE bookname = '{0}'", "eFact_OperType")
-            ' CInt of Nothing gives 0. When cofi has no row for the book, the column pass is
+            Dim strSQL As String = String.Format(My.Resources.QRY_CheckXmlTemplate, "eFact_OperType")
+            ' The book's template. CInt of Nothing gives 0: without a book, the column pass is
             ' skipped, but the default types are still verified at the end.
             Dim DocNum As Integer = CInt(Obj.ExecuteScalar(strSQL, Nothing, Nothing))
 
@@ -350,7 +350,7 @@ Public Class CLS_TipoComprobanteDAO
                 Dim DefaultValue As String
 
                 FieldName = "eFO_description"
-                TitleSQL = "SELECT itmname FROM itms WHERE itmtable = 'eFact_OperType' AND itmfield = '" & FieldName & "'"
+                TitleSQL = FieldName & " NVARCHAR(50) NULL"
                 DefaultValue = MODAPP.FieldsDescription
 
                 If Not tbBook.Columns.Contains(FieldName) Then
@@ -367,7 +367,7 @@ Public Class CLS_TipoComprobanteDAO
                 cont = cont + 1
 
                 FieldName = "eFO_cfdType"
-                TitleSQL = "SELECT itmname FROM itms WHERE itmtable = 'eFact_OperType' AND itmfield = '" & FieldName & "'"
+                TitleSQL = FieldName & " INT NULL"
                 DefaultValue = MODAPP.Header_Field_eFO_cfdType
 
                 If Not tbBook.Columns.Contains(FieldName) Then
@@ -381,7 +381,7 @@ Public Class CLS_TipoComprobanteDAO
                 cont = cont + 1
 
                 FieldName = "eFO_ReportName"
-                TitleSQL = "SELECT itmname FROM itms WHERE itmtable = 'eFact_OperType' AND itmfield = '" & FieldName & "'"
+                TitleSQL = FieldName & " NVARCHAR(50) NULL"
                 DefaultValue = MODAPP.Header_Field_ReportName
 
                 If Not tbBook.Columns.Contains(FieldName) Then
@@ -395,7 +395,7 @@ Public Class CLS_TipoComprobanteDAO
                 cont = cont + 1
 
                 FieldName = "eFO_Report"
-                TitleSQL = "SELECT itmname FROM itms WHERE itmtable = 'eFact_OperType' AND itmfield = '" & FieldName & "'"
+                TitleSQL = FieldName & " IMAGE NULL"
                 DefaultValue = MODAPP.Header_Field_Report
 
                 If Not tbBook.Columns.Contains(FieldName) Then
@@ -408,7 +408,7 @@ Public Class CLS_TipoComprobanteDAO
                 cont = cont + 1
 
                 FieldName = "eFO_ReportType"
-                TitleSQL = String.Format("SELECT itmname FROM itms WHERE itmtable = 'eFact_OperType' AND itmfield = '{0}'", FieldName)
+                TitleSQL = FieldName & " NVARCHAR(50) NULL"
                 DefaultValue = "Nombre de Archivo Crystal"
 
                 If Not tbBook.Columns.Contains(FieldName) Then
@@ -422,7 +422,7 @@ Public Class CLS_TipoComprobanteDAO
 
                 ' eFO_Direction
                 FieldName = "eFO_Direction"
-                TitleSQL = String.Format("SELECT itmname FROM itms WHERE itmtable = 'eFact_OperType' AND itmfield = '{0}'", FieldName)
+                TitleSQL = FieldName & " INT NULL"
                 DefaultValue = "Dirección del Comprobante"
 
                 If Not tbBook.Columns.Contains(FieldName) Then
@@ -436,7 +436,7 @@ Public Class CLS_TipoComprobanteDAO
 
                 'eFO_operType
                 FieldName = "eFO_operType"
-                TitleSQL = "SELECT itmname FROM itms WHERE itmtable = 'eFact_OperType' AND itmfield = '" & FieldName & "'"
+                TitleSQL = FieldName & " INT NULL"
                 DefaultValue = "Tipo de Operación"
 
                 If Not tbBook.Columns.Contains(FieldName) Then
@@ -446,14 +446,22 @@ Public Class CLS_TipoComprobanteDAO
 
 
                 MOD_Funciones.CheckFieldinTemplate(cont, FieldType.Numero, FieldName, DocNum, DefaultValue, 0)
+                cont = cont + 1
 
+                ' Insert and Update write it, GetTipoComprobante reads it.
+                FieldName = "eFO_isretension"
+                TitleSQL = FieldName & " INT NULL"
+                If Not tbBook.Columns.Contains(FieldName) Then
+                    fieldsSQL = fieldsSQL & IIf(fieldsSQL.Trim = String.Empty, TitleSQL, "," & TitleSQL)
+                End If
+                MOD_Funciones.CheckFieldinTemplate(cont, FieldType.Numero, FieldName, DocNum, FieldName, 0)
 
 
                 If fieldsSQL.Trim <> String.Empty Then
 
                     Dim HeadrTable As String = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName("eFact_OperType")
 
-                    strSQL = String.Format("UPDATE {0} SET {1}", HeadrTable, fieldsSQL)
+                    strSQL = String.Format("ALTER TABLE {0} ADD {1}", HeadrTable, fieldsSQL)
                     Obj.ExecuteNonQuery(strSQL, Nothing, Nothing)
                 End If
 
@@ -686,7 +694,7 @@ Public Class CLS_TipoComprobanteDAO
                 lsql.Append(String.Format(" and {0}='{1}'", "eFO_description", lInfo.Descripcion.Replace("'", "''")))
             End If
             If lInfo.Id <> lBook.Id Then
-                lsql.Append(String.Format(" and {0}={1}", "eFO_Id", lInfo.Id))
+                lsql.Append(String.Format(" and {0}={1}", "num_doc", lInfo.Id))
             End If
             If String.Compare(lInfo.ReportName.Trim, lBook.ReportName.Trim, True) <> 0 Then
                 lsql.Append(String.Format(" and {0}='{1}'", "eFO_ReportName", lInfo.ReportName.Replace("'", "''")))
