@@ -189,6 +189,7 @@ sealed class SqliteRewriter
         for (int k = 0; k < defs.Count; k++)
         {
             if (k > 0) o.AddRange(t.Take(add + 1).Select(x => new Tok(x.K, x.Text, true)).Prepend(new Tok(TK.Op, ";", false)));
+            if (k > 0 && defs[k].Count > 0) defs[k][0] = new Tok(defs[k][0].K, defs[k][0].Text, true); // "a INT,b INT": b follows the repeated ADD
             o.AddRange(defs[k].Count > 0 && defs[k][0].Is("CONSTRAINT") ? defs[k] : Column(defs[k], out _));
         }
         return o;

@@ -34,4 +34,17 @@ Public Class InstallerTests
         Assert.Equal(1, CInt(Project.Scalar("SELECT COUNT(*) FROM DOC_GRL01 WHERE Nombre = 'Comprobante' AND Cve_Doc = " & CInt(Template))))
         Assert.Equal(1, CInt(Project.Scalar("SELECT COUNT(*) FROM sysobjects WHERE name = '" & Table & "_basic'")))
     End Sub
+
+    <Fact>
+    Public Sub TheReceiptTypesStepAddsTheBooksColumnsAndWritesTheDefaultTypesOnce()
+        ' As the installers call it, twice. (It stops later, at the payment receipt's report attachment: see the README.)
+        For Run As Integer = 1 To 2
+            Dim Stop_ = Record.Exception(Sub() Call New LORVAVEX.MINETRA.Satelites.Facturak.CLS_TipoComprobanteBAL().AlterTableFieldReport())
+            If Stop_ IsNot Nothing Then Assert.StartsWith("Ocurrio un error al Verificar los Tipos de Comprobante", Stop_.Message)
+        Next
+        Dim Types = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_TipoComprobanteBAL().GetTiposComprobante()
+        Assert.Equal(1, Types.FindAll(Function(t) t.Descripcion = "Factura").Count)
+        Assert.True(Types.Find(Function(t) t.Descripcion = "Retencion").IsRetencion)
+        Assert.True(Types.Find(Function(t) t.Descripcion = "Recibos de Pago").Id > 0)
+    End Sub
 End Class
