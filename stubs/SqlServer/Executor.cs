@@ -535,7 +535,7 @@ sealed class Executor
     }
 
     static readonly System.Text.RegularExpressions.Regex UnnamedExpression = new(@"[()'+*/<>=-]|^[\d.]+$");
-    static readonly System.Text.RegularExpressions.Regex IsoDateTime = new(@"^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d\.\d{3}$");
+    static readonly System.Text.RegularExpressions.Regex IsoDateTime = new(@"^\d{4}-\d\d-\d\d( \d\d:\d\d:\d\d\.\d{3})?$");
 
     static TdsType Infer(List<object> values)
     {

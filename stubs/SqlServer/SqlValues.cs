@@ -115,8 +115,8 @@ static class SqlValues
             case "DATETIME": case "SMALLDATETIME": case "DATETIME2": case "DATE":
             {
                 DateTime d = v is string ds && style != null ? ParseStyled(ds, style.Value) : ToDate(v);
-                if (baseType == "DATE") d = d.Date;
-                return d.ToString(DateFormat, Inv);
+                // a DATE is kept as its day alone, so that it equals and compares with a 'yyyy-MM-dd' literal
+                return d.ToString(baseType == "DATE" ? "yyyy-MM-dd" : DateFormat, Inv);
             }
             case "CHAR": case "VARCHAR": case "NCHAR": case "NVARCHAR": case "TEXT": case "NTEXT": case "SYSNAME":
             {
