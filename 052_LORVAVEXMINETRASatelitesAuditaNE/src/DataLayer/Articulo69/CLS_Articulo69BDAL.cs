@@ -995,15 +995,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
         public void ActualizacionNuevosEstatus()
         {
             CLS_MAESTRA maestra = new CLS_MAESTRA() { ConnectionString = ConnectionString };
-            if (!string.IsNullOrEmpty(maestra.GetHeaderTableName(BookName)))
+            string header = maestra.GetHeaderTableName(BookName);
+            if (new CLS_Conf_Bloq(ConnectionString).GetBook(BookName) != null) // the book is in the catalogue (the header lookup gives its name for one that is not)
             {
                 // Legacy statuses are mapped one to one, and only active rows change. None of the
                 // new names equals an old one, so the order of the four statements does not
-                // matter. The batch targets the book name itself, not the resolved header name.
-                SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", BookName, "'En Plazo'", "'Pendiente'") +
-                    string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", BookName, "'Presentado'", "'En Proceso'") +
-                    string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", BookName, "'Resolución positiva'", "'Finalizado'") +
-                    string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", BookName, "'Resolución negativa'", "'Remover Estatus'"), ConnectionString, 999);
+                // matter. The batch targets the book's header table.
+                SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", header, "'En Plazo'", "'Pendiente'") +
+                    string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", header, "'Presentado'", "'En Proceso'") +
+                    string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", header, "'Resolución positiva'", "'Finalizado'") +
+                    string.Format("UPDATE {0} SET EstatusInvestigacion = {1} WHERE EstatusInvestigacion = {2} and NUM_DOC>0;", header, "'Resolución negativa'", "'Remover Estatus'"), ConnectionString, 999);
             }
         }
 
