@@ -38,8 +38,10 @@ namespace AuditaNETCore.Tests
         public void TheInstallerMakesItsBooksOnce()
         {
             // The whole ExecuteAssemblyBookStructure stops at its first step here (RequiredColumns: the client
-            // configuration table dbCONFIG99 is in no schema of database/), so this runs its book pass as the base
-            // class CLS_AssemblyStructure runs it: each book of GetDefaultBookStruct verified by CLS_Book.
+            // configuration table dbCONFIG99 is in no schema of database/; with it, the run passes the book pass and
+            // stops in fillDefaultDataSource, as the book ConfPaper is in no list of books the installer makes), so this
+            // runs its book pass as the base class CLS_AssemblyStructure runs it: each book of GetDefaultBookStruct
+            // verified by CLS_Book.
             string cs = standIn.ConnectionString("System");
             var books = new ChkAuditaNET().GetDefaultBookStruct();
             Assert.Equal(books.Count, MakeBooks(books));
