@@ -593,7 +593,7 @@ Public Class CLS_TipoComprobanteDAO
 
             ' The embedded report is saved only when no attachment exists yet for this section and
             ' Id, so running the check again does not add a second copy.
-            If FileAttachBo.GetFileAttach(FileAttachInfo.ProgramSec, FileAttachInfo.IdSec, True).FileData Is Nothing Then FileAttachBo.Save(FileAttachInfo)
+            If FileAttachBo.GetFileAttach(FileAttachInfo.ProgramSec, FileAttachInfo.IdSec, True)?.FileData Is Nothing Then FileAttachBo.Save(FileAttachInfo)
             If IdType = 0 Then IdType = finfo.Id
             TipoComprobante.ReportName = FileAttachInfo.FileName
             TipoComprobante.ReportType = "Administrado por el Libro CFDI"
