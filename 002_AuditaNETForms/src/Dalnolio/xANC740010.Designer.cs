@@ -22,7 +22,7 @@ namespace AuditaNET.Forms.Dalnolio
             this.ribbonPage1 = new DevExpress.XtraBars.Ribbon.RibbonPage();
             this.ribbonPageGroup1 = new DevExpress.XtraBars.Ribbon.RibbonPageGroup();
             this.SaveButton = new DevExpress.XtraBars.BarButtonItem();
-            this.cachedVentas_Producto_80_20_011 = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Resources.CachedVentas_Producto_80_20_01();
+            this.cachedVentas_Producto_80_20_011 = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.CachedVentas_Producto_80_20_01();
             this.SearchButton = new DevExpress.XtraEditors.SimpleButton();
             this.LicenciaTextEdit = new DevExpress.XtraEditors.TextEdit();
             this.labelControl1 = new DevExpress.XtraEditors.LabelControl();
@@ -240,7 +240,7 @@ namespace AuditaNET.Forms.Dalnolio
         private DevExpress.XtraBars.BarButtonItem SaveButton;
         private DevExpress.XtraBars.Ribbon.RibbonPage ribbonPage1;
         private DevExpress.XtraBars.Ribbon.RibbonPageGroup ribbonPageGroup1;
-        private LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Resources.CachedVentas_Producto_80_20_01 cachedVentas_Producto_80_20_011;
+        private LORVAVEX.MINETRA.Satelites.AuditaNET.Core.CachedVentas_Producto_80_20_01 cachedVentas_Producto_80_20_011;
         private DevExpress.XtraEditors.PanelControl panelControl3;
         private DevExpress.XtraGrid.GridControl ProyectosGridControl;
         private DevExpress.XtraGrid.Views.Grid.GridView ProyectosGridView;

@@ -747,9 +747,9 @@ namespace AuditaNET.Forms.SATProcess
                     SATWSVerificacionInfo = CLS_SATWSProcess.VerifyRequestWSSAT(ref SATWSSolicitudInfo);
                     contador++;
 
-                    if (SATWSVerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Terminada) { break; }
+                    if (SATWSVerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada) { break; }
 
-                    if (SATWSSolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.SinInformacion)
+                    if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.SinInformacion)
                     {
                         break;
                     }
@@ -760,7 +760,7 @@ namespace AuditaNET.Forms.SATProcess
                     }
 
                 }
-                while (contador < 10 && (SATWSVerificacionInfo == null || (SATWSVerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET != CLS_SolicitudInfo.Estatus.Terminada)));
+                while (contador < 10 && (SATWSVerificacionInfo == null || (SATWSVerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada)));
 
                 return SATWSVerificacionInfo;
             }

@@ -55,7 +55,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			CLS_Solicitud_BAL SolicitudBAL = new CLS_Solicitud_BAL();
 
-			int[] iArray = { (int)CLS_SolicitudInfo.Estatus.Enviada, (int)CLS_SolicitudInfo.Estatus.Recuperacion };
+			int[] iArray = { (int)SolicitudSAT.Status.Enviada, (int)SolicitudSAT.Status.Recuperacion };
 			List<CLS_SolicitudInfo> SolicitudList = SolicitudBAL.GetEntityObjectByEstatus(iArray);
 
 			SolicitudGridControl.DataSource = SolicitudList;
@@ -394,7 +394,7 @@ namespace AuditaNET.Forms.SATWSProcess
 							RFCEmisor = EmisorTextEdit.Text,
 							RFCReceptor = ReceptorTextEdit.Text,
 							TipoSolicitud = "CFDI",
-							EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Creada,
+							EstatusAuditaNET = SolicitudSAT.Status.Creada,
 							ImportClients = ClientescheckEdit.Checked,
 							ImportEmployes = TrabajadorescheckEdit.Checked,
 							ImportProducts = ProductoscheckEdit.Checked,
@@ -472,7 +472,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
 										if (MessageBox.Show(messagePrevy, "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) == DialogResult.Yes)
 										{
-											SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Recuperacion;
+											SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Recuperacion;
 											SATWSSolicitudInfo.IdSolicitud = IdSolicitudSAT;
 											SATWSSolicitudInfo.Id = SolicitudBAL.Save(SATWSSolicitudInfo);
 											CLS_SatCfdiDiario_BAL SatCfdiDiarioBAL = new CLS_SatCfdiDiario_BAL();
@@ -501,7 +501,7 @@ namespace AuditaNET.Forms.SATWSProcess
 							if (SATWSSolicitudInfo.CodEstatus == "5000")
 							{
 								#region Solicitud Aceptada
-								SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Enviada;
+								SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
 
 								MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
 								SATWSSolicitudInfo.Id = SolicitudBAL.Save(SATWSSolicitudInfo);

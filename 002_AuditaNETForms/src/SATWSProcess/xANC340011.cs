@@ -56,8 +56,8 @@ namespace AuditaNET.Forms.SATWSProcess
         {
             CLS_Solicitud_BAL SolicitudBAL = new CLS_Solicitud_BAL();
             int[] EstatusIds = new int[2] {
-                (int)CLS_SolicitudInfo.Estatus.Aceptada,
-                (int)CLS_SolicitudInfo.Estatus.Recuperar,
+                (int)SolicitudSAT.Status.Aceptada,
+                (int)SolicitudSAT.Status.Recuperar,
             };
             var L = SolicitudBAL.GetEntityObjectByEstatus(EstatusIds);
             SolicitudGridControl.DataSource = L;
@@ -490,7 +490,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             RFCEmisor = EmisorTextEdit.Text,
                             RFCReceptor = ReceptorTextEdit.Text,
                             TipoSolicitud = "Metadata",
-                            EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Nueva,
+                            EstatusAuditaNET = SolicitudSAT.Status.Nueva,
 
                             ImportClients = ClientescheckEdit.Checked,
                             ImportEmployes = TrabajadorescheckEdit.Checked,
@@ -597,7 +597,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         // logged and the request is not saved locally or centrally.
                         if (solicitudInfo.CodEstatus == "5000")
                         {
-                            solicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Aceptada;
+                            solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
 
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             // The local save comes before the central save, and a central failure
@@ -650,7 +650,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             RFCEmisor = EmisorTextEdit.Text,
                             RFCReceptor = ReceptorTextEdit.Text,
                             TipoSolicitud = "CFDI",
-                            EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Nueva,
+                            EstatusAuditaNET = SolicitudSAT.Status.Nueva,
 
                             ImportClients = ClientescheckEdit.Checked,
                             ImportEmployes = TrabajadorescheckEdit.Checked,
@@ -736,7 +736,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                     Mensaje += "Presione No, para continuar sin acciones. ";
                                     if (MessageBox.Show(Mensaje, "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == DialogResult.Yes)
                                     {
-                                        solicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Recuperar;
+                                        solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Recuperar;
                                         solicitudInfo.IdSolicitud = IdSolicitud;
                                         solicitudInfo.Id = solicitudBAL.Save(solicitudInfo);
                                         new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(solicitudInfo);
@@ -763,7 +763,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
                         if (solicitudInfo.CodEstatus == "5000")
                         {
-                            solicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Aceptada;
+                            solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             solicitudInfo.Id = solicitudBAL.Save(solicitudInfo);
 

@@ -47,8 +47,8 @@ namespace AuditaNET.Forms.SATWSProcess
             // The grid lists only requests in these two states, so generated, failed or finished
             // requests never appear here.
             int[] Estatus = new int[] { 
-                (int)CLS_SolicitudInfo.Estatus.Enviada,
-                (int)CLS_SolicitudInfo.Estatus.RecuperadoEnSoftware 
+                (int)SolicitudSAT.Status.Enviada,
+                (int)SolicitudSAT.Status.RecuperadoEnSoftware 
 			};
 
             List<CLS_SolicitudInfo> ListData = Blayer.GetEntityObjectByEstatus(Estatus);
@@ -534,7 +534,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         SATWSSolicitudInfo.RFCEmisor = EmisorTextEdit.Text;
                         SATWSSolicitudInfo.RFCReceptor = ReceptorTextEdit.Text;
                         SATWSSolicitudInfo.TipoSolicitud = "Metadata";
-                        SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Generada;
+                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Generada;
 
                         SATWSSolicitudInfo.ImportClients = ClientescheckEdit.Checked;
                         SATWSSolicitudInfo.ImportEmployes = TrabajadorescheckEdit.Checked;
@@ -651,7 +651,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         // Any other code is logged and nothing is saved locally or centrally.
                         if (SATWSSolicitudInfo.CodEstatus == "5000")
                         {
-                            SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Enviada;
+                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
 
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             // The local save comes first so the request carries its local Id
@@ -710,7 +710,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         Info.RFCEmisor = EmisorTextEdit.Text;
                         Info.RFCReceptor = ReceptorTextEdit.Text;
                         Info.TipoSolicitud = "CFDI";
-                        Info.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Generada;
+                        Info.EstatusAuditaNET = SolicitudSAT.Status.Generada;
 
                         Info.ImportClients = ClientescheckEdit.Checked;
                         Info.ImportEmployes = TrabajadorescheckEdit.Checked;
@@ -807,7 +807,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                         // RecuperadoEnSoftware is one of the two statuses LoadData
                                         // lists, which is what makes the recovered request
                                         // visible.
-                                        Info.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.RecuperadoEnSoftware;
+                                        Info.EstatusAuditaNET = SolicitudSAT.Status.RecuperadoEnSoftware;
                                         Info.IdSolicitud = IdSolicitudSAT;
                                         Info.Id = BLayer.Save(Info);
                                         new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(Info);
@@ -833,7 +833,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
                         if (Info.CodEstatus == "5000")
                         {
-                            Info.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Enviada;
+                            Info.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
 
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             Info.Id = BLayer.Save(Info);

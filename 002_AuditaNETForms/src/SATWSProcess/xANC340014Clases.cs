@@ -37,7 +37,7 @@ namespace AuditaNET.Forms.SATWSProcess
         private void LoadData()
         {
             CLS_Solicitud_BAL _solicitud_bal = new CLS_Solicitud_BAL();
-            Int32[] _estatusList = { (Int32)CLS_SolicitudInfo.Estatus.Enviada, (Int32)CLS_SolicitudInfo.Estatus.Aceptada };
+            Int32[] _estatusList = { (Int32)SolicitudSAT.Status.Enviada, (Int32)SolicitudSAT.Status.Aceptada };
             List<CLS_SolicitudInfo> _lstSolicitud = _solicitud_bal.GetEntityObjectByEstatus(_estatusList);
             SolicitudGridControl.DataSource = _lstSolicitud;
             SolicitudGridControl.RefreshDataSource();
@@ -334,7 +334,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 _solicitudInfo.RFCEmisor = EmisorTextEdit.Text;
                                 _solicitudInfo.RFCReceptor = ReceptorTextEdit.Text;
                                 _solicitudInfo.TipoSolicitud = "Metadata";
-                                _solicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Nueva;
+                                _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Nueva;
 
                                 _solicitudInfo.ImportClients = ClientescheckEdit.Checked;
                                 _solicitudInfo.ImportEmployes = TrabajadorescheckEdit.Checked;
@@ -387,7 +387,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                         Boolean IsCorrect = true;
                                         if (_solicitudInfo.CodEstatus == "5000")
                                         {
-                                            _solicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Enviada;
+                                            _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
                                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
 
                                             _solicitudInfo.Id = _solicitud_bal.Save(_solicitudInfo);
@@ -465,7 +465,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                     _solicitudInfo.RFCEmisor = EmisorTextEdit.Text;
                                     _solicitudInfo.RFCReceptor = ReceptorTextEdit.Text;
                                     _solicitudInfo.TipoSolicitud = "CFDI";
-                                    _solicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Nueva;
+                                    _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Nueva;
 
                                     _solicitudInfo.ImportClients = ClientescheckEdit.Checked;
                                     _solicitudInfo.ImportEmployes = TrabajadorescheckEdit.Checked;
@@ -529,7 +529,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                             Boolean IsCorrect = true;
                                             if (_solicitudInfo.CodEstatus == "5000")
                                             {
-                                                _solicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Enviada;
+                                                _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
                                                 MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
 
                                                 _solicitudInfo.Id = _solicitud_bal.Save(_solicitudInfo);

@@ -463,7 +463,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                     RFCEmisor = EmisorTextEdit.Text,
                                     RFCReceptor = ReceptorTextEdit.Text,
                                     TipoSolicitud = "CFDI",
-                                    EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Generado,
+                                    EstatusAuditaNET = SolicitudSAT.Status.Generado,
                                     ImportClients = ClientescheckEdit.Checked,
                                     ImportEmployes = TrabajadorescheckEdit.Checked,
                                     ImportProducts = ProductoscheckEdit.Checked,
@@ -496,7 +496,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 {
                                     if (SATWSSolicitudInfo.CodEstatus == "5000")
                                     {
-                                        SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Solicitado;
+                                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Solicitado;
 
                                         MessageToSplash(string.Format("Enviando {0}/ {1}", dt.Rows.Count, idx), string.Format("Error {0}", cntErrores));
 

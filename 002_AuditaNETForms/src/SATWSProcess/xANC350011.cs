@@ -122,8 +122,8 @@ namespace AuditaNET.Forms.SATWSProcess
             for (int contSolicitudesInfo = 0; contSolicitudesInfo < Solicitudes.Count; contSolicitudesInfo++)
             {
                 Solicitudes[contSolicitudesInfo].DescEstatusAuditaNET = "Terminada";
-                Solicitudes[contSolicitudesInfo].EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Terminado;
-                Solicitudes[contSolicitudesInfo].DescEstatusAuditaNET = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), (int)Solicitudes[contSolicitudesInfo].EstatusAuditaNET);
+                Solicitudes[contSolicitudesInfo].EstatusAuditaNET = SolicitudSAT.Status.Terminado;
+                Solicitudes[contSolicitudesInfo].DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), (int)Solicitudes[contSolicitudesInfo].EstatusAuditaNET);
                 SATSolicitudBAL.Save(Solicitudes[contSolicitudesInfo]);
 
                 try
@@ -141,7 +141,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     {
                         throw new Exception("No se pudo obtener respuesta");
                     }
-                    if (SATWSSolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Terminado)
+                    if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminado)
                     {
                         SATVerificacionBAL.Save(SATWSVerificacionInfo);
                         new Classes.CLS_RequestService().UpdateStatusRequestOnServer(SATWSSolicitudInfo, "Terminada");                        
@@ -160,12 +160,12 @@ namespace AuditaNET.Forms.SATWSProcess
                                                                       MessageBoxButtons.YesNo,
                                                                       MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
                                     {
-                                        SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.En_Espera;
+                                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.En_Espera;
                                         SATSolicitudBAL.SetPriority(SATWSSolicitudInfo);
                                     }
                                     break;
                                 case CLS_GeneralConfig_Info.TipoDescarga.Descargar_Importar_automaticamente:
-                                    SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.En_Espera;
+                                    SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.En_Espera;
                                     SATSolicitudBAL.SetPriority(SATWSSolicitudInfo);
                                     break;
                             }
@@ -194,10 +194,10 @@ namespace AuditaNET.Forms.SATWSProcess
                         {
                             AuditaNET.Forms.SATProcess.xANC610011 frmDescargar = new AuditaNET.Forms.SATProcess.xANC610011();
                             frmDescargar.ExecDescargar(ref SATWSSolicitudInfo, SATWSVerificacionInfo);
-                            SATWSSolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Descargado;
+                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Descargado;
                         }
                     }
-                    SATWSSolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), (int)SATWSSolicitudInfo.EstatusAuditaNET);
+                    SATWSSolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), (int)SATWSSolicitudInfo.EstatusAuditaNET);
                     SATWSSolicitudInfo.NumVerificaciones++;
                     SATSolicitudBAL.Save(SATWSSolicitudInfo);
                     throw new Exception(SATWSSolicitudInfo.DescEstatusAuditaNET);

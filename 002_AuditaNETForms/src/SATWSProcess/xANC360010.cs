@@ -333,10 +333,10 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			List<CLS_SolicitudInfo> list = (((GridView)SolicitudesGridView).DataSource as List<CLS_SolicitudInfo>);
 			list.Sort((CLS_SolicitudInfo x, CLS_SolicitudInfo y) => x.PrioridadEnCola.CompareTo(y.PrioridadEnCola));
-			int num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EnCola || x.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.PreparadoImp);
+			int num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.EnCola || x.EstatusAuditaNET == SolicitudSAT.Status.PreparadoImp);
 			if (num == -1)
 			{
-				num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Aceptada);
+				num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Aceptada);
 			}
 			if (num > -1)
 			{
@@ -368,10 +368,10 @@ namespace AuditaNET.Forms.SATWSProcess
 				Directory.CreateDirectory(text2);
 			}
 			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(0);
-			if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, CLS_SolicitudInfo.Estatus.Descargando))
+			if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, SolicitudSAT.Status.Descargando))
 			{
 				ChangeStatusProgress(rowHandle, 0, "En Proceso", "Descargando...");
-				ChangeEstatus(ref _SolicitudInfo, CLS_SolicitudInfo.Estatus.Descargando);
+				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Descargando);
 				List<CLS_DescargaInfo> list2 = new List<CLS_DescargaInfo>();
 				CLS_VerificacionInfo cLS_VerificacionInfo = new CLS_Verificacion_BAL().GetEntityObjectByFilter(string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''")));
 				if (cLS_VerificacionInfo == null)
@@ -442,7 +442,7 @@ namespace AuditaNET.Forms.SATWSProcess
 					}
 					ChangeStatusProgress(rowHandle, 100, "Completo", "Correcto!");
 				}
-				ChangeEstatus(ref _SolicitudInfo, CLS_SolicitudInfo.Estatus.Descargada);
+				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Descargada);
 				new Classes.CLS_RequestService().UpdateStatusRequestOnServer(_SolicitudInfo, "Descargada");
 			}
 			return list;
@@ -458,11 +458,11 @@ namespace AuditaNET.Forms.SATWSProcess
 				Directory.CreateDirectory(text);
 			}
 			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(0);
-			if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, CLS_SolicitudInfo.Estatus.Recuperando))
+			if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, SolicitudSAT.Status.Recuperando))
 			{
 				ChangeStatusProgress(rowHandle, 0, "En Proceso", "Recuperando...");
 				MessageToSplash("Recuperando paquetes", "Espere... esto puede tardar varios minutos...");
-				ChangeEstatus(ref _SolicitudInfo, CLS_SolicitudInfo.Estatus.Recuperando);
+				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Recuperando);
 				CLS_Descarga_BAL cLS_Descarga_BAL = new CLS_Descarga_BAL();
 				string text2 = string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''"));
 				List<CLS_DescargaInfo> list2 = cLS_Descarga_BAL.GetEntityObjectByFilter(text2);
@@ -627,9 +627,9 @@ namespace AuditaNET.Forms.SATWSProcess
 			{
 				rowHandle--;
 			}
-			if (CanExecuteStep(_WSSolicitud.EstatusAuditaNET, CLS_SolicitudInfo.Estatus.Extrayendo))
+			if (CanExecuteStep(_WSSolicitud.EstatusAuditaNET, SolicitudSAT.Status.Extrayendo))
 			{
-				ChangeEstatus(ref _WSSolicitud, CLS_SolicitudInfo.Estatus.Extrayendo);
+				ChangeEstatus(ref _WSSolicitud, SolicitudSAT.Status.Extrayendo);
 				ProcesoExtraccion = 0;
 				foreach (string item in FileNameZip)
 				{
@@ -657,7 +657,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void Execute_Importacion(ref CLS_SolicitudInfo _WSSolicitud, string FinalPathZip)
 		{
-			ChangeEstatus(ref _WSSolicitud, CLS_SolicitudInfo.Estatus.Importando);
+			ChangeEstatus(ref _WSSolicitud, SolicitudSAT.Status.Importando);
 			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(4);
 			if (!RLocal)
 			{
@@ -677,30 +677,30 @@ namespace AuditaNET.Forms.SATWSProcess
 			ImportBackgroundWorker.RunWorkerAsync();
 		}
 
-		private bool CanExecuteStep(CLS_SolicitudInfo.Estatus Current, CLS_SolicitudInfo.Estatus Next)
+		private bool CanExecuteStep(SolicitudSAT.Status Current, SolicitudSAT.Status Next)
 		{
 			switch (Current)
 			{
-			case CLS_SolicitudInfo.Estatus.ErrorDescarga:
-				if (Next != CLS_SolicitudInfo.Estatus.Descargando)
+			case SolicitudSAT.Status.ErrorDescarga:
+				if (Next != SolicitudSAT.Status.Descargando)
 				{
 					return false;
 				}
 				break;
-			case CLS_SolicitudInfo.Estatus.ErrorExtraccion:
-				if (Next != CLS_SolicitudInfo.Estatus.Extrayendo)
+			case SolicitudSAT.Status.ErrorExtraccion:
+				if (Next != SolicitudSAT.Status.Extrayendo)
 				{
 					return false;
 				}
 				break;
-			case CLS_SolicitudInfo.Estatus.ErrorImportacion:
-				if (Next != CLS_SolicitudInfo.Estatus.Importando)
+			case SolicitudSAT.Status.ErrorImportacion:
+				if (Next != SolicitudSAT.Status.Importando)
 				{
 					return false;
 				}
 				break;
-			case CLS_SolicitudInfo.Estatus.ErrorEnRecuperacion:
-				if (Next != CLS_SolicitudInfo.Estatus.Recuperando)
+			case SolicitudSAT.Status.ErrorEnRecuperacion:
+				if (Next != SolicitudSAT.Status.Recuperando)
 				{
 					return false;
 				}
@@ -729,9 +729,9 @@ namespace AuditaNET.Forms.SATWSProcess
 			process.Start();
 		}
 
-		private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, CLS_SolicitudInfo.Estatus WsEstatus)
+		private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, SolicitudSAT.Status WsEstatus)
 		{
-			bool flag = _WSSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EnCola || _WSSolicitud.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.PreparadoImp;
+			bool flag = _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EnCola || _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.PreparadoImp;
 			_WSSolicitud.EstatusAuditaNET = WsEstatus;
 			SATSolicitudBAL.Save(_WSSolicitud);
 			if (flag)
@@ -751,7 +751,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private bool CanExecuteDownload(ref CLS_SolicitudInfo _WSSolicitud)
 		{
-			CLS_SolicitudInfo cLS_SolicitudInfo = (((GridView)SolicitudesGridView).DataSource as List<CLS_SolicitudInfo>).Find((CLS_SolicitudInfo x) => x.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Descargando || x.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Importando || x.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Extrayendo || x.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.Recuperando);
+			CLS_SolicitudInfo cLS_SolicitudInfo = (((GridView)SolicitudesGridView).DataSource as List<CLS_SolicitudInfo>).Find((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Descargando || x.EstatusAuditaNET == SolicitudSAT.Status.Importando || x.EstatusAuditaNET == SolicitudSAT.Status.Extrayendo || x.EstatusAuditaNET == SolicitudSAT.Status.Recuperando);
 			if (cLS_SolicitudInfo != null)
 			{
 				if (cLS_SolicitudInfo.Id == _WSSolicitud.Id)
@@ -763,7 +763,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				{
 					return false;
 				}
-				_WSSolicitud.EstatusAuditaNET = ((_WSSolicitud.EstatusAuditaNET != CLS_SolicitudInfo.Estatus.EnRecuperacion) ? CLS_SolicitudInfo.Estatus.EnCola : CLS_SolicitudInfo.Estatus.PreparadoImp);
+				_WSSolicitud.EstatusAuditaNET = ((_WSSolicitud.EstatusAuditaNET != SolicitudSAT.Status.EnRecuperacion) ? SolicitudSAT.Status.EnCola : SolicitudSAT.Status.PreparadoImp);
 				SATSolicitudBAL.SetPriority(_WSSolicitud);
 				LoadData();
 				return false;
@@ -1104,7 +1104,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				LastNumDocSolicitud = cLS_SolicitudInfo.Id;
 				LoadStepDefault();
 				List<string> FileNameZip = new List<string>();
-				if (cLS_SolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.EnRecuperacion || cLS_SolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.PreparadoImp || cLS_SolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.ErrorEnRecuperacion)
+				if (cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.EnRecuperacion || cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.PreparadoImp || cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.ErrorEnRecuperacion)
 				{
 					FileNameZip = Execute_Recuperacion(ref cLS_SolicitudInfo);
 				}
@@ -1132,33 +1132,33 @@ namespace AuditaNET.Forms.SATWSProcess
 			{
 				switch (cLS_SolicitudInfo.EstatusAuditaNET)
 				{
-				case CLS_SolicitudInfo.Estatus.Descargando:
-					cLS_SolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ErrorDescarga;
+				case SolicitudSAT.Status.Descargando:
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorDescarga;
 					ChangeStatusProgress(0, 0, "Error", ex.Message);
 					break;
-				case CLS_SolicitudInfo.Estatus.Extrayendo:
-					cLS_SolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ErrorExtraccion;
+				case SolicitudSAT.Status.Extrayendo:
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorExtraccion;
 					break;
-				case CLS_SolicitudInfo.Estatus.Importando:
-					cLS_SolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ErrorImportacion;
+				case SolicitudSAT.Status.Importando:
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorImportacion;
 					break;
-				case CLS_SolicitudInfo.Estatus.Recuperando:
-					cLS_SolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ErrorEnRecuperacion;
+				case SolicitudSAT.Status.Recuperando:
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorEnRecuperacion;
 					break;
 				}
-				if (cLS_SolicitudInfo.EstatusAuditaNET == CLS_SolicitudInfo.Estatus.ErrorDescarga)
+				if (cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.ErrorDescarga)
 				{
 					Classes.CLS_SATWSProcess.VerifyRequestWSSAT(ref cLS_SolicitudInfo);
-					if (cLS_SolicitudInfo.EstatusAuditaNET != CLS_SolicitudInfo.Estatus.Expirada)
+					if (cLS_SolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Expirada)
 					{
-						cLS_SolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.ErrorDescarga;
+						cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorDescarga;
 					}
 					if (ex.Message.Contains("72hrs."))
 					{
 						LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset cLS_BookDataset = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("SATWSVerificacion", string.Format("{0}='{1}'", "IdSolicitud", cLS_SolicitudInfo.IdSolicitud?.Replace("'", "''")));
 						if (cLS_BookDataset != null && cLS_BookDataset.HeaderTable != null && cLS_BookDataset.HeaderTable.Rows.Count > 0 && Convert.ToDateTime(cLS_BookDataset.HeaderTable.Rows[0]["FHA_ALTA"]).AddSeconds(259200.0) >= new DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, DateTime.Now.Second))
 						{
-							cLS_SolicitudInfo.EstatusAuditaNET = CLS_SolicitudInfo.Estatus.Pendiente;
+							cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Pendiente;
 						}
 					}
 				}
@@ -1230,7 +1230,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			ImportTimer.Stop();
 			CLS_SolicitudInfo cLS_SolicitudInfo = ((GridView)SolicitudesGridView).GetRow(LastHndSolicitud) as CLS_SolicitudInfo;
 			new Classes.CLS_RequestService().UpdateStatusRequestOnServer(cLS_SolicitudInfo, "Importada");
-			ChangeEstatus(ref cLS_SolicitudInfo, isRecovering ? CLS_SolicitudInfo.Estatus.RecuperadoImp : CLS_SolicitudInfo.Estatus.Importada);
+			ChangeEstatus(ref cLS_SolicitudInfo, isRecovering ? SolicitudSAT.Status.RecuperadoImp : SolicitudSAT.Status.Importada);
 			LastNumDocSolicitud = 0;
 			LastHndSolicitud = -1;
 			LoadData();

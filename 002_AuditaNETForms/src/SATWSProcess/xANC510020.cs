@@ -153,7 +153,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             MessageBox.Show(string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                solicitud.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), solicitud.EstatusAuditaNET)
+                                solicitud.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), solicitud.EstatusAuditaNET)
                                 ), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
                     }
@@ -182,7 +182,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             MessageBox.Show(string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                solicitud.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), solicitud.EstatusAuditaNET)
+                                solicitud.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), solicitud.EstatusAuditaNET)
                                 ), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
                     }
@@ -211,7 +211,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             MessageBox.Show(string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                solicitud.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), solicitud.EstatusAuditaNET)
+                                solicitud.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), solicitud.EstatusAuditaNET)
                                 ), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
 
@@ -238,7 +238,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             MessageBox.Show(string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                solicitud.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), solicitud.EstatusAuditaNET)
+                                solicitud.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), solicitud.EstatusAuditaNET)
                                 ), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
                     }
@@ -829,7 +829,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             MessageBox.Show(string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                solicitud.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), solicitud.EstatusAuditaNET)
+                                solicitud.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), solicitud.EstatusAuditaNET)
                                 ), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
                     }

@@ -156,7 +156,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             string mensaje = string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                                           existe.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), existe.EstatusAuditaNET));
+                                                           existe.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), existe.EstatusAuditaNET));
                             MessageBox.Show(mensaje, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
                     }
@@ -178,7 +178,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             string mensaje = string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                                           existe.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), existe.EstatusAuditaNET));
+                                                           existe.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), existe.EstatusAuditaNET));
                             MessageBox.Show(mensaje, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
                     }
@@ -200,7 +200,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             string mensaje = string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                                           existe.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), existe.EstatusAuditaNET));
+                                                           existe.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), existe.EstatusAuditaNET));
                             MessageBox.Show(mensaje, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
 
@@ -220,7 +220,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             string mensaje = string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                                           existe.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), existe.EstatusAuditaNET));
+                                                           existe.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), existe.EstatusAuditaNET));
                             MessageBox.Show(mensaje, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
                     }
@@ -940,7 +940,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         else
                         {
                             string mensajes = string.Format("Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
-                                                            Existe.IdSolicitud, Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), Existe.EstatusAuditaNET));
+                                                            Existe.IdSolicitud, Enum.GetName(typeof(SolicitudSAT.Status), Existe.EstatusAuditaNET));
                             MessageBox.Show(mensajes, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
                     }

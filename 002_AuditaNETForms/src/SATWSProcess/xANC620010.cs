@@ -494,7 +494,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 String.Format(
                                     "Este día ya se encuentra procesando en la solicitud [{0}] con estatus [{1}], por lo cual no se procedera con el envió de solicitud.",
                                     fileRequestCFDI.IdSolicitud,
-                                    Enum.GetName(typeof(CLS_SolicitudInfo.Estatus), fileRequestCFDI.EstatusAuditaNET)),
+                                    Enum.GetName(typeof(SolicitudSAT.Status), fileRequestCFDI.EstatusAuditaNET)),
                                     "Informacion",
                                     MessageBoxButtons.OK,
                                     MessageBoxIcon.Information);
