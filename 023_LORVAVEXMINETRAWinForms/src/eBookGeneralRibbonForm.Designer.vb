@@ -107,7 +107,7 @@ Partial Class eBookGeneralRibbonForm
     Protected Friend WithEvents RibbonStatusBar As DevExpress.XtraBars.Ribbon.RibbonStatusBar
     Protected Friend WithEvents FormNameBarStaticItem As DevExpress.XtraBars.BarStaticItem
     Protected Friend WithEvents UserNameBarStaticItem As DevExpress.XtraBars.BarStaticItem
-    Protected Friend WithEvents ProgramMessageBarStaticItem As DevExpress.XtraBars.BarStaticItem
+    Public WithEvents ProgramMessageBarStaticItem As DevExpress.XtraBars.BarStaticItem
     Protected Friend WithEvents ExitBarButtonItem As DevExpress.XtraBars.BarButtonItem
     Protected Friend WithEvents RepositoryItemProgressBar1 As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
     Protected Friend WithEvents ClientPanel As DevExpress.XtraEditors.PanelControl

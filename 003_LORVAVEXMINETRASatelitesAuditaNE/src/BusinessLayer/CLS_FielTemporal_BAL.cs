@@ -12,7 +12,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
     /// Business rules for the "Aud_FielTemporal" book, which stores a temporary e-signature
     /// certificate, key, RFC and private-key password.
     /// </summary>
-    public class CLS_FielTemporal_BAL
+    public partial class CLS_FielTemporal_BAL
     {
         #region Members
         private CLS_FielTemporal_DAL fielTemporalDAL;

@@ -68,7 +68,7 @@ namespace AuditaNET.Classes
 
                 DirectoryInfo dirInfoEnviado = new DirectoryInfo(FacturasEmitidasDir);
                 DirectoryInfo dirInfoRecivido = new DirectoryInfo(FacturasRecibidasDir);
-                DirectoryInfo dirInfo = CFDIType == CLS_SATProcess.CFDIType.Sent ? dirInfoEnviado : dirInfoRecivido;
+                DirectoryInfo dirInfo = CFDIType == CLS_SATProcess.CFDIType.Invoice ? dirInfoEnviado : dirInfoRecivido;
 
                 DataTable dtSchemagMaestra = gMaestraSAT_BAL.GetTableSchema("gMaestraSat", "1");
                 DataTable dtSchemagComprobante = gMaestraSAT_BAL.GetTableSchema("gComprobanteSATENC", "1"); 
@@ -835,7 +835,7 @@ namespace AuditaNET.Classes
                     {
                         CLS_SATProcess.CurrentSettings = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess.CLS_SATProcess_Info();
                         CLS_SATProcess.CurrentSettings.Id = SesionId;
-                        if (CFDIType == CLS_SATProcess.CFDIType.Sent)
+                        if (CFDIType == CLS_SATProcess.CFDIType.Invoice)
                         {
                             CLS_SATProcess.LaunchImport();
                         }

@@ -162,7 +162,7 @@ namespace AuditaNET.Classes
                                 // configuration and grouping lists.
                                 gMaestra.XML = obj.ReadTextFile(FileName, null);
                                 #region CFDi 3.2
-                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gCom = CLS_IoXMLBAL.CreategComprobanteObject(null, gMaestra);
+                                LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gCom = CLS_IoXMLBAL.CreategComprobanteObject(null, gMaestra, 0);
                                 // Creando variable de comprobante.
                                 LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante();
                                 Comprobante comprobante32 = new Comprobante();

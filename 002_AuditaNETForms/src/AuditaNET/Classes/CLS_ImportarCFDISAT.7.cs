@@ -892,7 +892,7 @@ namespace AuditaNET.Classes
                                         if (UtilImport.ImportClient || UtilImport.ImportProduct || UtilImport.ImportSupplier
                                            || UtilImport.ImportSupplierProduct || UtilImport.ImportEmployee || UtilImport.ImportEmployeeConcept)
                                         {
-                                            UtilImport.ReadXML(_gMaestraInfo.XML);
+                                            UtilImport.ReadXML(_gMaestraInfo.XML, 0);
                                         }
                                     }
 

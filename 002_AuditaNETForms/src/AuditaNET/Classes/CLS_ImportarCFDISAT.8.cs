@@ -224,7 +224,7 @@ namespace AuditaNET.Classes
                                     // A base comprobante is built from the raw XML first. The
                                     // version-specific builders below receive it and fill it from
                                     // the parsed document.
-                                    CLS_gComprobanteInfo gComprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(null, gMaestraInfo);
+                                    CLS_gComprobanteInfo gComprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(null, gMaestraInfo, 0);
                                     cfdv3_3.Comprobante comprobante33 = new cfdv3_3.Comprobante();
                                     cfdv3_2.Comprobante comprobante32 = new cfdv3_2.Comprobante();
                                     var version = gMaestraBAL.GetVersionComprobante(gMaestraInfo.XML);

@@ -497,7 +497,7 @@ namespace AuditaNET.Classes
             var v_Book = new CLS_ReportBAL().GetReport(reportName);
             CLS_Report v_Reporte = new CLS_Report();
             v_Reporte.connectionString = strConnection;
-            v_Reporte.PerformReport(v_Book.Id);
+            v_Reporte.PerformReport(v_Book.Id, null);
         }
 
         /// <summary>

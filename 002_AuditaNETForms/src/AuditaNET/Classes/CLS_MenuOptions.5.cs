@@ -29,7 +29,7 @@ using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess;
-using Guardata_Entities = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects;
+using Guardata_Entities = LORVAVEX.MINETRA.Satelites.Facturak.Entity;
 using Guardata_BusinessLayer = LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer;
 using Guardata_DataLayer = LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer;
 using AuditaNET_Core= LORVAVEX.MINETRA.Satelites.AuditaNET.Core;
@@ -66,7 +66,7 @@ namespace AuditaNET.Classes
 
         private void ExecuteProjectSwitchForm()
         {
-            LORVAVEX.MINETRA.WinForms.Estuder.Forms.xESP110011 frm = new LORVAVEX.MINETRA.WinForms.Estuder.Forms.xESP110011();
+            xESP110011 frm = new xESP110011();
             LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project project = new LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project();
             LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy licenseService = new LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy();
             LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo reference = new LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo();
@@ -163,7 +163,7 @@ namespace AuditaNET.Classes
                     connectionString = connStr
                 };
                 // The report runs against the system database from the global configuration.
-                oCtr.PerformReport(reportInfo.Id, 0);
+                oCtr.PerformReport(reportInfo.Id, null, 0);
             }
             catch (Exception ex)
             {

@@ -699,7 +699,7 @@ namespace AuditaNET.Classes
 
         private void PerformValidateOfConciliation() {
 			try {
-				var phpScraper = new CLS_PHPScraper_BAL();
+				var phpScraper = new CLS_PHPScraper_BAL(Environment.CurrentDirectory, true);
 
 				// If the PHP resources are missing, the user may download and unpack them into the
 				// current directory before the form opens.
@@ -713,9 +713,9 @@ namespace AuditaNET.Classes
 								frmSplash.SetWaitFormCaption("Por favor, espere.");
 								// descargar el recurso necesario
 								frmSplash.SetWaitFormDescription("Descargando recurso...");
-								string fileZipPath = phpScraper.DownloadZipResource(TempPath);
+								string fileZipPath = phpScraper.DownloadZipResource();
 								frmSplash.SetWaitFormDescription("Descomprimiendo recurso...");
-								phpScraper.DescompressZip(fileZipPath, Environment.CurrentDirectory);
+								phpScraper.DescompressZip(fileZipPath);
 							} finally {
 								if (frmSplash.IsSplashFormVisible) {
 									frmSplash.CloseWaitForm();

@@ -20,6 +20,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             CLS_ResultSATProcess_DAL.UpdateAmounts(SessionId);
         }
 
+        /// <summary>The stored result of a session, by its document number (the retry of an import reads its session from it).</summary>
+        public LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess.CLS_ResultSATProcess_Info GetEntityObject(int num_doc)
+        {
+            return new CLS_ResultSATProcess_DAL().GetEntityObject(num_doc);
+        }
+
         public CLS_BookStructure GetBookStructure(string AssemblyName)
         {
             return CLS_SATBookBuilder.Build(AssemblyName, CLS_ResultSATProcess_DAL.BookName, "Resultados de los procesos del portal del SAT", "ProcessUser", "InitialDate:FECHA", "FinalDate:FECHA", "SaveInvoice:SINO", "SaveReceived:SINO", "Complement", "StartOn:FECHA", "EndOn:FECHA", "SearchFinished:SINO", "DownloadFinished:SINO", "ImportFinished:SINO", "AmountFind:NUMERO", "AmountDownload:NUMERO", "AmountImport:NUMERO", "Overwrite:SINO", "ImportClients:SINO", "ImportSuppliers:SINO", "ImportProducts:SINO", "ImportEmployes:SINO", "ImportSuplierProduct:SINO", "ImportEmployesProduct:SINO", "Cookie", "Comments", "ImportFinished2:SINO", "CancIssued:NUMERO", "CancReceived:NUMERO", "Duracion", "AproxD", "AproxH", "AproxM", "KeepFiles:SINO", "RetryImport:SINO", "RetryImportReceived:SINO", "SessionId", "CFDIStatus", "CancellationStatus");
