@@ -1,4 +1,6 @@
+using System.Collections;
 using System.Collections.Generic;
+using LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks;
@@ -11,6 +13,41 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
     public class CLS_CatalogoCuenta_BAL
     {
         public const string BookName = "CatalogoCuenta";
+
+        private static string Connection
+        {
+            get { return PROCNASA.GLOBAL.CONFIG.SystemConnectionString; }
+        }
+
+        /// <summary>Removes the accounts of the year and month (AuditaNET replaces them with the ones of a newer file).</summary>
+        public void Delete(int Anio, string Mes)
+        {
+            string table = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = Connection }.GetHeaderTableName(BookName);
+            Hashtable parameters = new Hashtable { { "@Anio", Anio }, { "@Mes", int.Parse(Mes) } };
+            PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(string.Format("DELETE FROM {0} WHERE NUM_DOC > 0 AND Anio = @Anio AND Mes = @Mes", table), parameters, Connection, 90);
+        }
+
+        /// <summary>Adds one row a account of the file, with its year, month and RFC; returns how many.</summary>
+        public int Save(EntityObjects.CLS_CatalogoCuentas_v1_3_Info.Catalogo Info)
+        {
+            if (Info == null || Info.Ctas == null)
+                return 0;
+            foreach (var cta in Info.Ctas)
+            {
+                List<CLS_FieldValues> values = new List<CLS_FieldValues>();
+                values.Add(new CLS_FieldValues("RFC", Info.RFC, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
+                values.Add(new CLS_FieldValues("Anio", Info.Anio, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number));
+                values.Add(new CLS_FieldValues("Mes", int.Parse(Info.Mes), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number));
+                values.Add(new CLS_FieldValues("CodAgrup", cta.CodAgrup, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
+                values.Add(new CLS_FieldValues("NumCta", cta.NumCta, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
+                values.Add(new CLS_FieldValues("Descripcion", cta.Desc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
+                values.Add(new CLS_FieldValues("SubCtaDe", cta.SubCtaDe, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
+                values.Add(new CLS_FieldValues("Nivel", cta.Nivel, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number));
+                values.Add(new CLS_FieldValues("Natur", cta.Natur, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
+                CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, values, null, Connection);
+            }
+            return Info.Ctas.Count;
+        }
 
         public CLS_BookStructure GetBookStructure(string AssemblyName)
         {

@@ -2092,7 +2092,7 @@ namespace AuditaNET.Classes
             try
             {
                 DataSet ds = null;
-                using (XLWorkbook workbook = new XLWorkbook(FileName, XLEventTracking.Disabled))
+                using (XLWorkbook workbook = new XLWorkbook(FileName))
                 {
                     var sheetsCount = workbook.Worksheets.Count();
                     ds = new DataSet(Path.GetFileName(FileName));
