@@ -100,6 +100,18 @@ namespace AuditaNET.Tests
             Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(new[] { "admin", "admin", "ANDA" }, db.Folder));
         }
 
+        /// <summary>Runs the test's job on a thread of its own and fails it when it has not ended within the time given (a window left waiting under Mono).</summary>
+        private static void Within(int seconds, Action job)
+        {
+            Exception failure = null;
+            var worker = new System.Threading.Thread(() => { try { job(); } catch (Exception ex) { failure = ex; } }) { IsBackground = true };
+            worker.SetApartmentState(System.Threading.ApartmentState.STA);
+            worker.Start();
+            Assert.True(worker.Join(TimeSpan.FromSeconds(seconds)), "The job did not end within " + seconds + " s.");
+            if (failure != null)
+                System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
+        }
+
         private static List<string> Run(Action job)
         {
             using (var closer = new DialogCloser())
@@ -113,43 +125,51 @@ namespace AuditaNET.Tests
         [Fact]
         public void ExecPath_AnswersTheMonitorsDownloadOfARequest()
         {
-            object response = Execute("admin admin ANDA 5 [ProjectId=1]");
-            Assert.Equal(string.Empty, Description(response) ?? string.Empty);
+            Within(60, () => Assert.Equal(string.Empty, Description(Execute("admin admin ANDA 5 [ProjectId=1]")) ?? string.Empty));
         }
 
         [Fact]
         public void ExecPath_RefusesAWrongPasswordAndAnUnknownOption()
         {
-            Assert.Contains("no existe", Description(Execute("admin wrong ANDA 5")));
-            Assert.Contains("[NOEXISTE]", Description(Execute("admin admin NOEXISTE")));
+            Within(60, () =>
+            {
+                Assert.Contains("no existe", Description(Execute("admin wrong ANDA 5")));
+                Assert.Contains("[NOEXISTE]", Description(Execute("admin admin NOEXISTE")));
+            });
         }
 
         [Fact]
         public void OptionFromItsCommandLine_OpensItsWindow()
         {
-            SignIn();
-            var option = new CLS_MenuOptions("CXLS");
-            List<string> opened = Run(option.PerformOption);
-            Assert.Contains("AuditaNET.Forms.Utilerias.xANP100010", opened);
+            Within(60, () =>
+            {
+                SignIn();
+                Assert.Contains("AuditaNET.Forms.Utilerias.xANP100010", Run(new CLS_MenuOptions("CXLS").PerformOption));
+            });
         }
 
         [Fact]
         public void UnknownOption_OpensNothing()
         {
-            SignIn();
-            Assert.Empty(Run(new CLS_MenuOptions("NOEXISTE").PerformOption));
+            Within(60, () =>
+            {
+                SignIn();
+                Assert.Empty(Run(new CLS_MenuOptions("NOEXISTE").PerformOption));
+            });
         }
 
         [Fact]
         public void MainWindowHandlers_OpenTheirOptionsWindows()
         {
-            SignIn();
-            using (var main = new AuditaNET.Forms.xANM100010())
+            Within(60, () =>
             {
-                MethodInfo handler = typeof(AuditaNET.Forms.xANM100010).GetMethod("ConfiguracionGeneralbarButtonItem_ItemClick", BindingFlags.NonPublic | BindingFlags.Instance);
-                List<string> opened = Run(() => handler.Invoke(main, new object[] { null, null }));
-                Assert.Contains("AuditaNET.Forms.xANC130010", opened);
-            }
+                SignIn();
+                using (var main = new AuditaNET.Forms.xANM100010())
+                {
+                    MethodInfo handler = typeof(AuditaNET.Forms.xANM100010).GetMethod("ConfiguracionGeneralbarButtonItem_ItemClick", BindingFlags.NonPublic | BindingFlags.Instance);
+                    Assert.Contains("AuditaNET.Forms.xANC130010", Run(() => handler.Invoke(main, new object[] { null, null })));
+                }
+            });
         }
     }
 }
