@@ -99,7 +99,7 @@ namespace AuditaNET.Classes
             if (!Convert.ToBoolean(CargarStatusProcesos().Rows[0]["Overwrite"]))
                 ImportXMLSAT_Bulk((CLS_SATProcess.CFDIType)(T==0?0:1));                
             else
-                ImportXMLSAT_Overwrite((CLS_SATProcess.CFDIType)(T == 0 ? 0 : 1));
+                new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_ImportarCFDISATv2(ConnectionString).ImportWeb(ProcessId, T);
             
         }
 
