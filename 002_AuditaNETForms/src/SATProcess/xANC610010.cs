@@ -423,15 +423,15 @@ namespace AuditaNET.Forms.SATProcess
                     this.MessageToSplash("Verificando..", "");
                     SATWSVerificacionInfo = CLS_SATWSProcess.VerifyRequestWSSAT(ref SATWSSolicitudInfo);
                     intentos++;
-                    if (SATWSVerificacionInfo == null || SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.EnProcesoDescarga)
+                    if (SATWSVerificacionInfo == null || SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada)
                     {
                         // A verification error ends the loop at once, without waiting.
-                        if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.ErrorVerificacion)
+                        if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Rechazada)
                             break;
                         this.MessageToSplash("Verificando Solicitud", string.Format("Reintento [{0}], espere un minuto.", intentos));
                         Thread.Sleep(60000);
                     }
-                } while (intentos < 10 && (SATWSVerificacionInfo == null || (SATWSVerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.EnProcesoDescarga)));
+                } while (intentos < 10 && (SATWSVerificacionInfo == null || (SATWSVerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada)));
                 return SATWSVerificacionInfo;
 
             }
@@ -640,7 +640,7 @@ namespace AuditaNET.Forms.SATProcess
                     throw new Exception(string.Format("\nRespuesta del SAT\nCodEstatus: {0}\nMensaje: {1}", SolicitudInfo.CodEstatus, SolicitudInfo.Mensaje));
                 }
                 CLS_VerificacionInfo Verificacion = this.ExecVerificarSolicitud(ref SolicitudInfo);
-                if (SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.EnProcesoDescarga)
+                if (SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                 {
                     this.ExecDescargarSolicitud(ref SolicitudInfo, Verificacion);
                 }

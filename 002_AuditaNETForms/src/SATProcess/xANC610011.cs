@@ -439,10 +439,10 @@ namespace AuditaNET.Forms.SATProcess
 
                     intent++;
 
-                    if (VerificacionInfo == null || SATWSSolicitudInfo.EstatusAuditaNET != LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.SolicitudSAT.Status.Terminada)
+                    if (VerificacionInfo == null || SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada)
                     {
                         // A rejected request stops polling at once, without the one-minute wait.
-                        if (SATWSSolicitudInfo.EstatusAuditaNET == LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.SolicitudSAT.Status.Rechazada)
+                        if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Rechazada)
                         {
                             break;
                         }
@@ -452,7 +452,7 @@ namespace AuditaNET.Forms.SATProcess
                     }
                 }
                 while (intent < 10 &&
-                    (VerificacionInfo == null || (VerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET != LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.SolicitudSAT.Status.Terminada)));
+                    (VerificacionInfo == null || (VerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada)));
 
                 return VerificacionInfo;
             }
@@ -485,7 +485,7 @@ namespace AuditaNET.Forms.SATProcess
                 }
 
                 // Anything other than Terminada returns silently without downloading.
-                if (SATWSSolicitudInfo.EstatusAuditaNET == LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.SolicitudSAT.Status.Terminada)
+                if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                 {
                     ExecDescargarSolicitud(ref SATWSSolicitudInfo, iVerificacion);
                 }
@@ -661,7 +661,7 @@ namespace AuditaNET.Forms.SATProcess
                     throw new Exception("Solicitud no aceptada.");
 
                 CLS_VerificacionInfo VerificacionInfo = ExecVerificarSolicitud(ref SATWSSolicitudInfo);
-                if (SATWSSolicitudInfo.EstatusAuditaNET == LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.SolicitudSAT.Status.Terminada)
+                if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                 {
                     ExecDescargarSolicitud(ref SATWSSolicitudInfo, VerificacionInfo);
                 }

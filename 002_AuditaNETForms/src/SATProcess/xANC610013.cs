@@ -749,7 +749,7 @@ namespace AuditaNET.Forms.SATProcess
 
                     if (SATWSVerificacionInfo != null && SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada) { break; }
 
-                    if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.SinInformacion)
+                    if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Rechazada)
                     {
                         break;
                     }

@@ -55,7 +55,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			CLS_Solicitud_BAL SolicitudBAL = new CLS_Solicitud_BAL();
 
-			int[] iArray = { (int)SolicitudSAT.Status.Enviada, (int)SolicitudSAT.Status.Recuperacion };
+			int[] iArray = { (int)SolicitudSAT.Status.Aceptada, (int)SolicitudSAT.Status.Recuperacion };
 			List<CLS_SolicitudInfo> SolicitudList = SolicitudBAL.GetEntityObjectByEstatus(iArray);
 
 			SolicitudGridControl.DataSource = SolicitudList;
@@ -394,7 +394,7 @@ namespace AuditaNET.Forms.SATWSProcess
 							RFCEmisor = EmisorTextEdit.Text,
 							RFCReceptor = ReceptorTextEdit.Text,
 							TipoSolicitud = "CFDI",
-							EstatusAuditaNET = SolicitudSAT.Status.Creada,
+							EstatusAuditaNET = SolicitudSAT.Status.Nueva,
 							ImportClients = ClientescheckEdit.Checked,
 							ImportEmployes = TrabajadorescheckEdit.Checked,
 							ImportProducts = ProductoscheckEdit.Checked,
@@ -501,7 +501,7 @@ namespace AuditaNET.Forms.SATWSProcess
 							if (SATWSSolicitudInfo.CodEstatus == "5000")
 							{
 								#region Solicitud Aceptada
-								SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
+								SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
 
 								MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
 								SATWSSolicitudInfo.Id = SolicitudBAL.Save(SATWSSolicitudInfo);

@@ -57,7 +57,7 @@ namespace AuditaNET.Forms.SATWSProcess
             CLS_Solicitud_BAL SolicitudBAL = new CLS_Solicitud_BAL();
             int[] EstatusIds = new int[2] {
                 (int)SolicitudSAT.Status.Aceptada,
-                (int)SolicitudSAT.Status.Recuperar,
+                (int)SolicitudSAT.Status.Recuperacion,
             };
             var L = SolicitudBAL.GetEntityObjectByEstatus(EstatusIds);
             SolicitudGridControl.DataSource = L;
@@ -736,7 +736,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                     Mensaje += "Presione No, para continuar sin acciones. ";
                                     if (MessageBox.Show(Mensaje, "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == DialogResult.Yes)
                                     {
-                                        solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Recuperar;
+                                        solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Recuperacion;
                                         solicitudInfo.IdSolicitud = IdSolicitud;
                                         solicitudInfo.Id = solicitudBAL.Save(solicitudInfo);
                                         new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(solicitudInfo);

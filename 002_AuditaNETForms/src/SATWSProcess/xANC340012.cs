@@ -47,8 +47,8 @@ namespace AuditaNET.Forms.SATWSProcess
             // The grid lists only requests in these two states, so generated, failed or finished
             // requests never appear here.
             int[] Estatus = new int[] { 
-                (int)SolicitudSAT.Status.Enviada,
-                (int)SolicitudSAT.Status.RecuperadoEnSoftware 
+                (int)SolicitudSAT.Status.Aceptada,
+                (int)SolicitudSAT.Status.Recuperacion 
 			};
 
             List<CLS_SolicitudInfo> ListData = Blayer.GetEntityObjectByEstatus(Estatus);
@@ -534,7 +534,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         SATWSSolicitudInfo.RFCEmisor = EmisorTextEdit.Text;
                         SATWSSolicitudInfo.RFCReceptor = ReceptorTextEdit.Text;
                         SATWSSolicitudInfo.TipoSolicitud = "Metadata";
-                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Generada;
+                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Nueva;
 
                         SATWSSolicitudInfo.ImportClients = ClientescheckEdit.Checked;
                         SATWSSolicitudInfo.ImportEmployes = TrabajadorescheckEdit.Checked;
@@ -651,7 +651,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         // Any other code is logged and nothing is saved locally or centrally.
                         if (SATWSSolicitudInfo.CodEstatus == "5000")
                         {
-                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
+                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
 
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             // The local save comes first so the request carries its local Id
@@ -710,7 +710,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         Info.RFCEmisor = EmisorTextEdit.Text;
                         Info.RFCReceptor = ReceptorTextEdit.Text;
                         Info.TipoSolicitud = "CFDI";
-                        Info.EstatusAuditaNET = SolicitudSAT.Status.Generada;
+                        Info.EstatusAuditaNET = SolicitudSAT.Status.Nueva;
 
                         Info.ImportClients = ClientescheckEdit.Checked;
                         Info.ImportEmployes = TrabajadorescheckEdit.Checked;
@@ -792,7 +792,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             else if (!IsAuto)
                             {
                                 // Only requests already downloaded or imported offer recovery. On
-                                // "Yes" a new local record is saved with RecuperadoEnSoftware and
+                                // "Yes" a new local record is saved with Recuperacion and
                                 // the earlier request Id, so LoadData shows it in the grid.
                                 if (Estatus == "Descargada" || Estatus == "Importada")
                                 {
@@ -804,10 +804,10 @@ namespace AuditaNET.Forms.SATWSProcess
                                         Message,
                                         "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == DialogResult.Yes)
                                     {
-                                        // RecuperadoEnSoftware is one of the two statuses LoadData
+                                        // Recuperacion is one of the two statuses LoadData
                                         // lists, which is what makes the recovered request
                                         // visible.
-                                        Info.EstatusAuditaNET = SolicitudSAT.Status.RecuperadoEnSoftware;
+                                        Info.EstatusAuditaNET = SolicitudSAT.Status.Recuperacion;
                                         Info.IdSolicitud = IdSolicitudSAT;
                                         Info.Id = BLayer.Save(Info);
                                         new CLS_SatCfdiDiario_BAL().ActualizarPorSolicitud(Info);
@@ -833,7 +833,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
                         if (Info.CodEstatus == "5000")
                         {
-                            Info.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
+                            Info.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
 
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             Info.Id = BLayer.Save(Info);

@@ -37,7 +37,7 @@ namespace AuditaNET.Forms.SATWSProcess
         private void LoadData()
         {
             CLS_Solicitud_BAL _solicitud_bal = new CLS_Solicitud_BAL();
-            Int32[] _estatusList = { (Int32)SolicitudSAT.Status.Enviada, (Int32)SolicitudSAT.Status.Aceptada };
+            Int32[] _estatusList = { (Int32)SolicitudSAT.Status.Aceptada, (Int32)SolicitudSAT.Status.Aceptada };
             List<CLS_SolicitudInfo> _lstSolicitud = _solicitud_bal.GetEntityObjectByEstatus(_estatusList);
             SolicitudGridControl.DataSource = _lstSolicitud;
             SolicitudGridControl.RefreshDataSource();
@@ -387,7 +387,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                         Boolean IsCorrect = true;
                                         if (_solicitudInfo.CodEstatus == "5000")
                                         {
-                                            _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
+                                            _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
 
                                             _solicitudInfo.Id = _solicitud_bal.Save(_solicitudInfo);
@@ -529,7 +529,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                             Boolean IsCorrect = true;
                                             if (_solicitudInfo.CodEstatus == "5000")
                                             {
-                                                _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
+                                                _solicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                                                 MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
 
                                                 _solicitudInfo.Id = _solicitud_bal.Save(_solicitudInfo);

@@ -463,7 +463,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                     RFCEmisor = EmisorTextEdit.Text,
                                     RFCReceptor = ReceptorTextEdit.Text,
                                     TipoSolicitud = "CFDI",
-                                    EstatusAuditaNET = SolicitudSAT.Status.Generado,
+                                    EstatusAuditaNET = SolicitudSAT.Status.Nueva,
                                     ImportClients = ClientescheckEdit.Checked,
                                     ImportEmployes = TrabajadorescheckEdit.Checked,
                                     ImportProducts = ProductoscheckEdit.Checked,
@@ -496,7 +496,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 {
                                     if (SATWSSolicitudInfo.CodEstatus == "5000")
                                     {
-                                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Solicitado;
+                                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
 
                                         MessageToSplash(string.Format("Enviando {0}/ {1}", dt.Rows.Count, idx), string.Format("Error {0}", cntErrores));
 

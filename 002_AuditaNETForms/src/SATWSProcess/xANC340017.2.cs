@@ -43,7 +43,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         SATWSSolicitudInfo.RFCEmisor = EmisorTextEdit.Text;
                         SATWSSolicitudInfo.RFCReceptor = ReceptorTextEdit.Text;
                         SATWSSolicitudInfo.TipoSolicitud = "CFDI";
-                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.EnSolicitud;
+                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Nueva;
                         SATWSSolicitudInfo.ImportClients = ClientescheckEdit.Checked;
                         SATWSSolicitudInfo.ImportEmployes = TrabajadorescheckEdit.Checked;
                         SATWSSolicitudInfo.ImportProducts = ProductoscheckEdit.Checked;
@@ -76,7 +76,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         // code leaves the request unsaved and only adds a note to the detail text.
                         if (SATWSSolicitudInfo.CodEstatus == "5000")
                         {
-                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Guardada;
+                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             // Se recupera el ID de la solicitud insertado en la base
                             SATWSSolicitudInfo.Id = SolicitudBAL.Save(SATWSSolicitudInfo);

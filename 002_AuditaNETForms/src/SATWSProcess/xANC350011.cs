@@ -122,7 +122,7 @@ namespace AuditaNET.Forms.SATWSProcess
             for (int contSolicitudesInfo = 0; contSolicitudesInfo < Solicitudes.Count; contSolicitudesInfo++)
             {
                 Solicitudes[contSolicitudesInfo].DescEstatusAuditaNET = "Terminada";
-                Solicitudes[contSolicitudesInfo].EstatusAuditaNET = SolicitudSAT.Status.Terminado;
+                Solicitudes[contSolicitudesInfo].EstatusAuditaNET = SolicitudSAT.Status.Terminada;
                 Solicitudes[contSolicitudesInfo].DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), (int)Solicitudes[contSolicitudesInfo].EstatusAuditaNET);
                 SATSolicitudBAL.Save(Solicitudes[contSolicitudesInfo]);
 
@@ -141,7 +141,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     {
                         throw new Exception("No se pudo obtener respuesta");
                     }
-                    if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminado)
+                    if (SATWSSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                     {
                         SATVerificacionBAL.Save(SATWSVerificacionInfo);
                         new Classes.CLS_RequestService().UpdateStatusRequestOnServer(SATWSSolicitudInfo, "Terminada");                        
@@ -160,12 +160,12 @@ namespace AuditaNET.Forms.SATWSProcess
                                                                       MessageBoxButtons.YesNo,
                                                                       MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
                                     {
-                                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.En_Espera;
+                                        SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.EsperaDescarga;
                                         SATSolicitudBAL.SetPriority(SATWSSolicitudInfo);
                                     }
                                     break;
                                 case CLS_GeneralConfig_Info.TipoDescarga.Descargar_Importar_automaticamente:
-                                    SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.En_Espera;
+                                    SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.EsperaDescarga;
                                     SATSolicitudBAL.SetPriority(SATWSSolicitudInfo);
                                     break;
                             }
@@ -194,7 +194,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         {
                             AuditaNET.Forms.SATProcess.xANC610011 frmDescargar = new AuditaNET.Forms.SATProcess.xANC610011();
                             frmDescargar.ExecDescargar(ref SATWSSolicitudInfo, SATWSVerificacionInfo);
-                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Descargado;
+                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Descargada;
                         }
                     }
                     SATWSSolicitudInfo.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), (int)SATWSSolicitudInfo.EstatusAuditaNET);

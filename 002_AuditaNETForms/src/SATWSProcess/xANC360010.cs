@@ -333,7 +333,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			List<CLS_SolicitudInfo> list = (((GridView)SolicitudesGridView).DataSource as List<CLS_SolicitudInfo>);
 			list.Sort((CLS_SolicitudInfo x, CLS_SolicitudInfo y) => x.PrioridadEnCola.CompareTo(y.PrioridadEnCola));
-			int num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.EnCola || x.EstatusAuditaNET == SolicitudSAT.Status.PreparadoImp);
+			int num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || x.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion);
 			if (num == -1)
 			{
 				num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Aceptada);
@@ -681,25 +681,25 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			switch (Current)
 			{
-			case SolicitudSAT.Status.ErrorDescarga:
+			case SolicitudSAT.Status.DescargaFallida:
 				if (Next != SolicitudSAT.Status.Descargando)
 				{
 					return false;
 				}
 				break;
-			case SolicitudSAT.Status.ErrorExtraccion:
+			case SolicitudSAT.Status.ExtraccionFallida:
 				if (Next != SolicitudSAT.Status.Extrayendo)
 				{
 					return false;
 				}
 				break;
-			case SolicitudSAT.Status.ErrorImportacion:
+			case SolicitudSAT.Status.ImportacionFallida:
 				if (Next != SolicitudSAT.Status.Importando)
 				{
 					return false;
 				}
 				break;
-			case SolicitudSAT.Status.ErrorEnRecuperacion:
+			case SolicitudSAT.Status.RecuperacionFallida:
 				if (Next != SolicitudSAT.Status.Recuperando)
 				{
 					return false;
@@ -731,7 +731,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, SolicitudSAT.Status WsEstatus)
 		{
-			bool flag = _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EnCola || _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.PreparadoImp;
+			bool flag = _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion;
 			_WSSolicitud.EstatusAuditaNET = WsEstatus;
 			SATSolicitudBAL.Save(_WSSolicitud);
 			if (flag)
@@ -763,7 +763,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				{
 					return false;
 				}
-				_WSSolicitud.EstatusAuditaNET = ((_WSSolicitud.EstatusAuditaNET != SolicitudSAT.Status.EnRecuperacion) ? SolicitudSAT.Status.EnCola : SolicitudSAT.Status.PreparadoImp);
+				_WSSolicitud.EstatusAuditaNET = ((_WSSolicitud.EstatusAuditaNET != SolicitudSAT.Status.Recuperacion) ? SolicitudSAT.Status.EsperaDescarga : SolicitudSAT.Status.EsperaRecuperacion);
 				SATSolicitudBAL.SetPriority(_WSSolicitud);
 				LoadData();
 				return false;
@@ -1104,7 +1104,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				LastNumDocSolicitud = cLS_SolicitudInfo.Id;
 				LoadStepDefault();
 				List<string> FileNameZip = new List<string>();
-				if (cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.EnRecuperacion || cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.PreparadoImp || cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.ErrorEnRecuperacion)
+				if (cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Recuperacion || cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion || cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.RecuperacionFallida)
 				{
 					FileNameZip = Execute_Recuperacion(ref cLS_SolicitudInfo);
 				}
@@ -1133,32 +1133,32 @@ namespace AuditaNET.Forms.SATWSProcess
 				switch (cLS_SolicitudInfo.EstatusAuditaNET)
 				{
 				case SolicitudSAT.Status.Descargando:
-					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorDescarga;
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.DescargaFallida;
 					ChangeStatusProgress(0, 0, "Error", ex.Message);
 					break;
 				case SolicitudSAT.Status.Extrayendo:
-					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorExtraccion;
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ExtraccionFallida;
 					break;
 				case SolicitudSAT.Status.Importando:
-					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorImportacion;
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ImportacionFallida;
 					break;
 				case SolicitudSAT.Status.Recuperando:
-					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorEnRecuperacion;
+					cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.RecuperacionFallida;
 					break;
 				}
-				if (cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.ErrorDescarga)
+				if (cLS_SolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.DescargaFallida)
 				{
 					Classes.CLS_SATWSProcess.VerifyRequestWSSAT(ref cLS_SolicitudInfo);
 					if (cLS_SolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Expirada)
 					{
-						cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.ErrorDescarga;
+						cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.DescargaFallida;
 					}
 					if (ex.Message.Contains("72hrs."))
 					{
 						LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset cLS_BookDataset = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("SATWSVerificacion", string.Format("{0}='{1}'", "IdSolicitud", cLS_SolicitudInfo.IdSolicitud?.Replace("'", "''")));
 						if (cLS_BookDataset != null && cLS_BookDataset.HeaderTable != null && cLS_BookDataset.HeaderTable.Rows.Count > 0 && Convert.ToDateTime(cLS_BookDataset.HeaderTable.Rows[0]["FHA_ALTA"]).AddSeconds(259200.0) >= new DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, DateTime.Now.Hour, DateTime.Now.Minute, DateTime.Now.Second))
 						{
-							cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Pendiente;
+							cLS_SolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
 						}
 					}
 				}
@@ -1230,7 +1230,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			ImportTimer.Stop();
 			CLS_SolicitudInfo cLS_SolicitudInfo = ((GridView)SolicitudesGridView).GetRow(LastHndSolicitud) as CLS_SolicitudInfo;
 			new Classes.CLS_RequestService().UpdateStatusRequestOnServer(cLS_SolicitudInfo, "Importada");
-			ChangeEstatus(ref cLS_SolicitudInfo, isRecovering ? SolicitudSAT.Status.RecuperadoImp : SolicitudSAT.Status.Importada);
+			ChangeEstatus(ref cLS_SolicitudInfo, isRecovering ? SolicitudSAT.Status.Recuperada : SolicitudSAT.Status.Importada);
 			LastNumDocSolicitud = 0;
 			LastHndSolicitud = -1;
 			LoadData();

@@ -300,7 +300,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     MessageToSplash("Verificando..", "");
                     iVerificacion = CLS_SATWSProcess.VerifyRequestWSSAT(ref SATWSSolicitudInfo);
                     reintento++;
-                    if (iVerificacion == null || SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.SolicitudFinalizada)
+                    if (iVerificacion == null || SATWSSolicitudInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada)
                     {
                         MessageToSplash("Verificando Solicitud", string.Format("Reintento [{0}], espere un minuto.", reintento));
                         // This blocks the UI thread for the full minute. The splash text is set
@@ -311,7 +311,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 } while (reintento < 10 && (iVerificacion == null  || (iVerificacion != null &&
                                                                       SATWSSolicitudInfo.EstatusAuditaNET !=
                                                                       SolicitudSAT.Status
-                                                                          .SolicitudFinalizada)));
+                                                                          .Terminada)));
 
                 return iVerificacion;
             }
@@ -561,7 +561,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     throw new Exception("Solicitud no aceptada.");
                 }
                 CLS_VerificacionInfo iVerificacion = ExecVerificarSolicitud(ref iSolicitudInfo);
-                if (iSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.SolicitudFinalizada )
+                if (iSolicitudInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada )
                 {
                     ExecDescargarSolicitud(ref iSolicitudInfo, iVerificacion);
                 }

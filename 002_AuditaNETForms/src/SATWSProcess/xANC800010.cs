@@ -129,8 +129,8 @@ namespace AuditaNET.Forms.SATWSProcess
             private void LoadData()
             {
                 CLS_Solicitud_BAL MyBAL = new CLS_Solicitud_BAL();
-                // Requests with status Enviada or the raw value 15 are listed.
-                int[] Filtro = new int[] { ((int)SolicitudSAT.Status.Enviada), 15 };
+                // Requests with status Aceptada or the raw value 15 are listed.
+                int[] Filtro = new int[] { ((int)SolicitudSAT.Status.Aceptada), 15 };
                 List<CLS_SolicitudInfo> _DataSolicitudes = MyBAL.GetEntityObjectByEstatus(Filtro);
                 SolicitudGridControl.DataSource = _DataSolicitudes;
                 SolicitudGridControl.RefreshDataSource();
@@ -185,7 +185,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             RFCEmisor = CompanyInfo.Rfc,
                             RFCReceptor = "",
                             TipoSolicitud = Requester.TipoDescargaMasivaTerceros.Metadata.ToString(),
-                            EstatusAuditaNET = SolicitudSAT.Status.NoEnviada
+                            EstatusAuditaNET = SolicitudSAT.Status.Nueva
                         };
                         CLS_SatCfdiDiario_BAL MyBAL = new CLS_SatCfdiDiario_BAL();
                         List<CLS_SatCfdiDiarioInfo> _DataSatCfdiDiario = MyBAL.GetEntityObjectByRankStatus(SATWSSolicitudInfo.FechaInicial,
@@ -254,7 +254,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         // other code saves nothing.
                         if (SATWSSolicitudInfo.CodEstatus == "5000")
                         {
-                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
+                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             // The local save comes before the central one, so a central failure
                             // leaves a local record with no server copy. That case is only

@@ -467,7 +467,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                                         RFCEmisor = EmisorTextEdit.Text,
                                         RFCReceptor = ReceptorTextEdit.Text,
                                         TipoSolicitud = "Metadata",
-                                        EstatusAuditaNET = SolicitudSAT.Status.NotProcessed,
+                                        EstatusAuditaNET = SolicitudSAT.Status.Nueva,
                                         ImportClients = ClientescheckEdit.Checked,
                                         ImportEmployes = TrabajadorescheckEdit.Checked,
                                         ImportProducts = ProductoscheckEdit.Checked,
@@ -524,7 +524,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                                         // counts and are pushed to the central server.
                                         if (SATWSSolicitudInfo.CodEstatus == "5000") {
                                            
-                                           SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.AcceptedRequest;
+                                           SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                                             SATWSSolicitudInfo.Id = SolicitudBAL.Save(SATWSSolicitudInfo);
 
@@ -613,7 +613,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                                         RFCEmisor = EmisorTextEdit.Text,
                                         RFCReceptor = ReceptorTextEdit.Text,
                                         TipoSolicitud = "CFDI",
-                                        EstatusAuditaNET = SolicitudSAT.Status.NotProcessed,
+                                        EstatusAuditaNET = SolicitudSAT.Status.Nueva,
                                         ImportClients = ClientescheckEdit.Checked,
                                         ImportEmployes = TrabajadorescheckEdit.Checked,
                                         ImportProducts = ProductoscheckEdit.Checked,
@@ -673,7 +673,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                                         bool CanCloseSplashScreen = true;
                                         if (SATWSSolicitudInfo.CodEstatus == "5000") {
                                         
-                                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.AcceptedRequest;
+                                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                                             SATWSSolicitudInfo.Id = SolicitudBAL.Save(SATWSSolicitudInfo);
 
