@@ -266,13 +266,13 @@ namespace AuditaNET.Forms.SATProcess
         {
             if (CLS_SATProcess.CurrentSettings.SaveInvoice)
             {
-                CLS_SATProcess_DAL.SetStatusImport((int)CLS_SATProcess.ImportType.Invoice, CLS_SATProcess.CurrentSettings.Id, false);
+                CLS_SATProcess_DAL.SetStatusImport((int)CLS_SATProcess.CFDIType.Invoice, CLS_SATProcess.CurrentSettings.Id, false);
                 CLS_SATProcess.LaunchImport();
             }
 
             if (CLS_SATProcess.CurrentSettings.SaveReceived)
             {
-                CLS_SATProcess_DAL.SetStatusImport((int)CLS_SATProcess.ImportType.Received, CLS_SATProcess.CurrentSettings.Id, false);
+                CLS_SATProcess_DAL.SetStatusImport((int)CLS_SATProcess.CFDIType.Received, CLS_SATProcess.CurrentSettings.Id, false);
                 CLS_SATProcess.LaunchImportReceived();
             }
 

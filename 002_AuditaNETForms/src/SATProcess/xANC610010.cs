@@ -232,7 +232,7 @@ namespace AuditaNET.Forms.SATProcess
                     zip.Dispose();
                 }
 
-                CLS_AnalisisMetadatos objAnalisisMetadatos = new CLS_AnalisisMetadatos("", "");
+                CLS_AnalisisMetadatos objAnalisisMetadatos = new CLS_AnalisisMetadatos("");
 
 
 

@@ -238,7 +238,7 @@ namespace AuditaNET.Forms.SATProcess
                     zip.Dispose();
                 }
 
-                CLS_AnalisisMetadatos solicitudBussines = new CLS_AnalisisMetadatos("", "");
+                CLS_AnalisisMetadatos solicitudBussines = new CLS_AnalisisMetadatos("");
 
                 foreach (string varFileName in System.IO.Directory.GetFiles(pathSource, "*.txt"))
                 {

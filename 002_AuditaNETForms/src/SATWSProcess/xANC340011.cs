@@ -200,7 +200,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     Efirma = "ANFC";
             }
 
-            if (GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.MonitorWindows)
+            if (GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.Automatico)
             {
                 CLS_PERMISOS pemisos = new CLS_PermissionBAL().GetUserPermissionsOverAuditaNet();
                 if (pemisos != null)

@@ -118,7 +118,7 @@ namespace AuditaNET.Forms.SATWSProcess
             foreach (CLS_SatCfdiDiarioInfo iDay in FoundList)
             {
                 CLS_SatCfdiDiarioInfo iInfo = RangoList.Find(x =>
-                                                               ((int)x.TipoComprobante == (IsInvoice ? (int)CLS_SatCfdiDiarioInfo.TipoComprobanteEnum.Emitido : (int)CLS_SatCfdiDiarioInfo.TipoComprobanteEnum.Recibido)) &&
+                                                               ((int)x.TipoComprobante == (IsInvoice ? (int)CLS_SatCfdiDiarioInfo.Tipo.Emitido : (int)CLS_SatCfdiDiarioInfo.Tipo.Recibido)) &&
                                                                x.Fecha.ToString("yyyy-MM-dd") == iDay.Fecha.ToString("yyyy-MM-dd")
                                                             );
                 // A day with no analysis row for the chosen type is collected into a

@@ -148,7 +148,7 @@ namespace AuditaNET.Forms.SATWSProcess
             foreach (CLS_SatCfdiDiarioInfo iDay in fullDays)
             {
                 CLS_SatCfdiDiarioInfo day =
-                    days.Find(x => x.TipoComprobante == (IsInvoice ? TipoComprobanteFilterEnum.Emitidos : TipoComprobanteFilterEnum.Recibidos) && x.Fecha.ToString("yyyy-MM-dd") == iDay.Fecha.ToString("yyyy-MM-dd"));
+                    days.Find(x => x.TipoComprobante == (IsInvoice ? CLS_SatCfdiDiarioInfo.Tipo.Emitidos : CLS_SatCfdiDiarioInfo.Tipo.Recibidos) && x.Fecha.ToString("yyyy-MM-dd") == iDay.Fecha.ToString("yyyy-MM-dd"));
 
                 if (day != null)
                 {
@@ -216,7 +216,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     codForm = "ANCZ";
             }
 
-            if (this.GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.PorCarga)
+            if (this.GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.Automatico)
             {
                 var BAL = new CLS_PermissionBAL();
                 var permisos = BAL.GetUserPermissionsOverAuditaNet();

@@ -246,7 +246,7 @@ namespace AuditaNET.Forms.SATWSProcess
             {
                 // Dates are compared as yyyy-MM-dd text, so any time-of-day part on either side is
                 // ignored.
-                CLS_SatCfdiDiarioInfo DayInfo = SATRankList.Find(x => x.TipoComprobante == (IsInvoice ? (byte)TiposComprobante.Emitido : (byte)TiposComprobante.Recibido) && x.Fecha.ToString("yyyy-MM-dd") == iDay.Fecha.ToString("yyyy-MM-dd"));
+                CLS_SatCfdiDiarioInfo DayInfo = SATRankList.Find(x => x.TipoComprobante == (IsInvoice ? CLS_SatCfdiDiarioInfo.Tipo.Emitido : CLS_SatCfdiDiarioInfo.Tipo.Recibido) && x.Fecha.ToString("yyyy-MM-dd") == iDay.Fecha.ToString("yyyy-MM-dd"));
                 if (DayInfo != null)
                 {
                     Total += DayInfo.Cantidad;
@@ -321,7 +321,7 @@ namespace AuditaNET.Forms.SATWSProcess
             // The external process is started only when the monitor is driven by the Windows clock
             // and the user holds permission index 6. If the permissions cannot be read, nothing is
             // launched.
-            if (GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.RelojWindows)
+            if (GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.Automatico)
             {
                 CLS_PERMISOS Permisos = new CLS_PermissionBAL().GetUserPermissionsOverAuditaNet();
                 if (Permisos == null) return;

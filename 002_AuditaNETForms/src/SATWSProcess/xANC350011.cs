@@ -164,7 +164,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                         SATSolicitudBAL.SetPriority(SATWSSolicitudInfo);
                                     }
                                     break;
-                                case CLS_GeneralConfig_Info.TipoDescarga.Descargar_Importar_automaticamente:
+                                case CLS_GeneralConfig_Info.TipoDescarga.Automatica:
                                     SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.EsperaDescarga;
                                     SATSolicitudBAL.SetPriority(SATWSSolicitudInfo);
                                     break;
@@ -185,7 +185,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                         LaunchDownload(SATWSSolicitudInfo.Id);
                                     }
                                     break;
-                                case CLS_GeneralConfig_Info.TipoDescarga.Descargar_Importar_automaticamente:
+                                case CLS_GeneralConfig_Info.TipoDescarga.Automatica:
                                     LaunchDownload(SATWSSolicitudInfo.Id);
                                     break;
                             }

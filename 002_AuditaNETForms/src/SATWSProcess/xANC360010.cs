@@ -477,7 +477,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				string text3 = string.Format("{1}{0}", Environment.NewLine, "Resultado de recuperación:");
 				string text4 = string.Empty;
 				NorlaTix.StorageManager storageManager = new NorlaTix.StorageManager(CONFIG.SystemConnectionString);
-				int bookId = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBookId(_maestra.GetHeaderTableName("SATWSDescarga"));
+				int bookId = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBookId(_maestra.GetHeaderTableName("SATWSDescarga"));
 				foreach (CLS_DescargaInfo item in list2)
 				{
 					if (File.Exists(item.RutaZip))
@@ -568,7 +568,7 @@ namespace AuditaNET.Forms.SATWSProcess
 					list3 = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach().FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
 					{
 						ProgramSec = _SolicitudInfo.IdSolicitud
-					}, bClearFilter: false);
+					}, IncludeFile: false);
 					if (list3 == null)
 					{
 						list3 = new List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo>();
@@ -824,7 +824,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				if (File.Exists(FileZipURL))
 				{
 					FileInfo fileInfo = new FileInfo(FileZipURL);
-					LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book cLS_Book = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book();
+					LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book cLS_Book = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
 					NorlaTix.Entities.Document document = new NorlaTix.Entities.Document
 					{
 						BookId = cLS_Book.GetBookId(_maestra.GetHeaderTableName("SATWSDescarga")),

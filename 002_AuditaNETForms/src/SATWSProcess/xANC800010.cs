@@ -58,7 +58,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 // The helper is started only when the automatic monitor is set to this process and
                 // the user holds the StartUpANT permission. A null permission set ends the call
                 // quietly.
-                if(GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.SATWSProcess)
+                if(GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.Automatico)
                 {
                     //Verificar, obtener y establecer permisos
                     CLS_PERMISOS _Permisos = new CLS_PermissionBAL().GetUserPermissionsOverAuditaNet();
@@ -190,7 +190,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         CLS_SatCfdiDiario_BAL MyBAL = new CLS_SatCfdiDiario_BAL();
                         List<CLS_SatCfdiDiarioInfo> _DataSatCfdiDiario = MyBAL.GetEntityObjectByRankStatus(SATWSSolicitudInfo.FechaInicial,
                                                                                                            SATWSSolicitudInfo.FechaFinal,
-                                                                                                           (int)CLS_SatCfdiDiarioInfo.EstatusDownload.NoEnviado);
+                                                                                                           (int)CLS_SatCfdiDiarioInfo.TEstatus.NoExistente);
                         MessageToSplash("Enviando solicitud", "Verificando su existencia");
                         int _Id = 0;
                         string _Estatus = string.Empty;

@@ -23,6 +23,21 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             ((CLS_gComprobanteSAT_DAL)CreateDAL()).AltergComprobanteENC();
         }
 
+        /// <summary>
+        /// Saves the header built from the SAT's metadata: the header of the same UUID is updated, else a new one is
+        /// stored. Returns the header's number.
+        /// </summary>
+        public int SaveMetadata(Facturak.Entity.CLS_gComprobanteInfo gComprobanteInfo)
+        {
+            var dal = (CLS_gComprobanteSAT_DAL)CreateDAL();
+            int id = dal.GetIDByUUID(gComprobanteInfo.UUID);
+            if (id <= 0)
+                return dal.InsertMetadata(gComprobanteInfo);
+            gComprobanteInfo.Id = id;
+            dal.UpdateMetadata(gComprobanteInfo);
+            return id;
+        }
+
         public bool CreateIdgMaestraIndex()
         {
             return CreateDAL().CreateIdgMaestraIndex();

@@ -93,6 +93,26 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return m_gMaestraSATDAL.GetTableSchema(Book, tipo);
         }
 
+        /// <summary>
+        /// Saves a record built from the SAT's metadata: the record of the same UUID is updated, else a new one is
+        /// stored. Returns the record's number.
+        /// </summary>
+        public int SaveMetadata(Facturak.Entity.CLS_gMaestraInfo gMaestraInfo)
+        {
+            int id = m_gMaestraSATDAL.GetIDByUUID(gMaestraInfo.uuid);
+            if (id <= 0)
+                return m_gMaestraSATDAL.InsertMetadata(gMaestraInfo);
+            gMaestraInfo.ID = id;
+            m_gMaestraSATDAL.UpdataMetadata(gMaestraInfo);
+            return id;
+        }
+
+        /// <summary>Records when the SAT status of the record changed and its cancellation date.</summary>
+        public void ActualizarFechaEstatusSAT(Facturak.Entity.CLS_gMaestraInfo gMaestraInfo)
+        {
+            m_gMaestraSATDAL.ActualizarFechaEstatusSAT(gMaestraInfo);
+        }
+
         public new Facturak.Entity.CLS_gMaestraInfo GetEntityObjectByUUID(string UUID, string conn)
         {
             return m_gMaestraSATDAL.GetEntityObjectsByUUID(UUID, conn);

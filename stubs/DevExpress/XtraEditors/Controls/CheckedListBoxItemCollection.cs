@@ -26,6 +26,13 @@ namespace DevExpress.XtraEditors.Controls
             Changed?.Invoke(this, EventArgs.Empty);
         }
 
+        /// <summary>Values given as they are (texts and the like) become unchecked items.</summary>
+        public void AddRange(object[] items)
+        {
+            foreach (var i in items) Items.Add(i as CheckedListBoxItem ?? new CheckedListBoxItem(i));
+            Changed?.Invoke(this, EventArgs.Empty);
+        }
+
         public int IndexOf(object value)
         {
             for (int i = 0; i < Count; i++) if (ReferenceEquals(this[i], value) || ListSource.SameValue(this[i].Value, value)) return i;
