@@ -393,7 +393,7 @@ namespace AuditaNET.Forms.Articulo69
 			string ListOfRFCPresuntos = string.Empty;
 			int IDInsertado;
 			string EstatusBitacora = "OK";
-			LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.dalvatix.www.Articulo69Bresponse Articulo69Bresponse = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.dalvatix.www.Articulo69Bresponse();
+			Articulo69Bresponse Articulo69Bresponse = new Articulo69Bresponse();
 			LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL MaestraSATBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL();
 			try {
 				Articulo69BBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69.CLS_Articulo69B_BAL();
@@ -403,7 +403,7 @@ namespace AuditaNET.Forms.Articulo69
 				} else {
 					dtRFCs = Articulo69BBAL.GetSuppliersAndClient();
 				}
-				LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.dalvatix.www.DalvatixService wsCQtiweb = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.dalvatix.www.DalvatixService();
+				DalvatixService wsCQtiweb = new DalvatixService();
 				// Earlier results are cleared before the loop, so the grid only holds rows from
 				// this run.
 				if ((this.dtBOLETINADOS != null)) {

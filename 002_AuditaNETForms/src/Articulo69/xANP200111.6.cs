@@ -43,7 +43,7 @@ namespace AuditaNET.Forms.Articulo69
             int EncontradoVerificar = this.Total_Encontrado;
 
             //Instanciamos al WS de Dalvatix
-            var WSFactura = new Core.mx.com.dalvatix.www.DalvatixService();
+            var WSFactura = new DalvatixService();
 
             BAL = new CLS_Articulo69BAL();
 
@@ -51,7 +51,7 @@ namespace AuditaNET.Forms.Articulo69
             splashScreenManager1.SetWaitFormCaption("Consultando Listas Negras SAT...");
             Application.DoEvents();
 
-            Core.mx.com.dalvatix.www.Articulo69response[] @object = new Core.mx.com.dalvatix.www.Articulo69response[0];
+            Articulo69response[] @object = new Articulo69response[0];
             //Llamado al Servicio Web Service
             int timesToRetry = 5;
             string lastError = string.Empty;
@@ -90,7 +90,7 @@ namespace AuditaNET.Forms.Articulo69
                     // A queried RFC is kept only if the response array holds an element with
                     // exactly the same RFC string; the split pieces are not trimmed, so "A, B"
                     // would look for " B" and delete it.
-                    if (Array.Find(@object, delegate (Core.mx.com.dalvatix.www.Articulo69response element) { return element.RFC == expectedValue; }) == null)
+                    if (Array.Find(@object, delegate (Articulo69response element) { return element.RFC == expectedValue; }) == null)
                     {
                         BAL.DeleteByRFC(RFC);
                     }
@@ -109,7 +109,7 @@ namespace AuditaNET.Forms.Articulo69
             // The progress counters are borrowed for this pass and put back to the caller's values
             // before returning, so outer progress reporting is not disturbed.
             this.Total_A_Verificar = @object.Length;
-            foreach (Core.mx.com.dalvatix.www.Articulo69response response in @object)
+            foreach (Articulo69response response in @object)
             {
                 if (response != null && response.IsArticulo69)
                 {
@@ -478,9 +478,9 @@ namespace AuditaNET.Forms.Articulo69
 
             int existe;
 
-            Core.mx.com.dalvatix.www.DalvatixService WSFactura;
+            DalvatixService WSFactura;
 
-            Core.mx.com.dalvatix.www.Articulo69response response = new Core.mx.com.dalvatix.www.Articulo69response();
+            Articulo69response response = new Articulo69response();
 
             CLS_gMaestraSAT_BAL ID_SAT = new CLS_gMaestraSAT_BAL();
             try
@@ -495,7 +495,7 @@ namespace AuditaNET.Forms.Articulo69
                 else
                     dt = BAL.GetSuppliersAndClient();
 
-                WSFactura = new Core.mx.com.dalvatix.www.DalvatixService();
+                WSFactura = new DalvatixService();
 
                 if (dtBOLETINADOS != null)
                     dtBOLETINADOS.Clear();

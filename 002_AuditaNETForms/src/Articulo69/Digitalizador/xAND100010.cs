@@ -58,7 +58,7 @@ namespace AuditaNET.Forms.Articulo69.Digitalizador
         /// </summary>
         private void AgregarbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            xAND110010 frm = new xAND110010 {DocId = DocId,BookId = BookId,Articulo=Articulo,RFC = RFC};
+            xAND110010 frm = new xAND110010 {DocId = DocId,BookId = BookId,Articulo=Articulo.ToString(),RFC = RFC};
             frm.ShowDialog();
             GetListaDocumentos();
 
