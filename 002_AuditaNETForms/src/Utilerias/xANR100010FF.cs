@@ -102,7 +102,7 @@ namespace AuditaNET.Forms.Utilerias
             if (HelpTable == null)
                 throw new Exception(string.Format("No fue posible encontrar la ayuda [{0}].", HelpName));
 
-            LORVAVEX.MINETRA.WinForms.eBook.CLS_PERFORMHELP PerformHelp = new LORVAVEX.MINETRA.WinForms.eBook.CLS_PERFORMHELP(ControlTextBox, HelpTable, false, "", 0);
+            LORVAVEX.MINETRA.WinForms.eBOOK.CLS_PERFORMHELP PerformHelp = new LORVAVEX.MINETRA.WinForms.eBOOK.CLS_PERFORMHELP(ControlTextBox, HelpTable, false, "", 0);
             PerformHelp.PerformHelp();
         }
 

@@ -564,7 +564,7 @@ namespace AuditaNET.Forms.Utilerias
                         proyectos.AuthSoapHdValue = new AuthSoapHd();
                         proyectos.AuthSoapHdValue.UserName = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("ENCRYPTED_SERVICE_USERNAME_PLACEHOLDER"));
                         proyectos.AuthSoapHdValue.Password = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("ENCRYPTED_SERVICE_PASSWORD_PLACEHOLDER"));
-                        LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.CLS_ProjectInfo _ProjectInfo = proyectos.GetProject(Convert.ToInt32(ProjectId));
+                        LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.CLS_ProjectInfo _ProjectInfo = proyectos.GetProject(Convert.ToInt32(ProjectId));
                         if (_ProjectInfo == null)
                         {
                             throw new Exception(String.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", ProjectId));

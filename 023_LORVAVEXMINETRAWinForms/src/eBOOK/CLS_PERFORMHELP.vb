@@ -15,7 +15,7 @@ Namespace eBOOK
         Private ReadOnly m_Multiple As Boolean
         Private ReadOnly m_AdditionalWhere As String
 
-        Public Sub New(ByVal ControlTextBox As Control, ByVal HelpInfo As CLS_TabEstInfo, Optional ByVal Multiple As Boolean = False, Optional ByVal AdditionalWhere As String = "", Optional ByVal DetailRow As Integer = 0)
+        Public Sub New(ByVal ControlTextBox As Object, ByVal HelpInfo As CLS_TabEstInfo, Optional ByVal Multiple As Boolean = False, Optional ByVal AdditionalWhere As String = "", Optional ByVal DetailRow As Integer = 0)
             m_Control = ControlTextBox
             m_Help = HelpInfo
             m_Multiple = Multiple

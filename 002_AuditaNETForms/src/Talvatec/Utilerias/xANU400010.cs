@@ -144,13 +144,13 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
             LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo ProjectInfo = Project.GetProjectFromSys(System.Convert.ToInt32(ProjectId));
             if (ProjectInfo == null)
             {
-                using (LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.Service Service = new LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.Service())
+                using (LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.Service Service = new LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.Service())
                 {
-                    Service.AuthSoapHdValue = new LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.AuthSoapHd();
+                    Service.AuthSoapHdValue = new LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.AuthSoapHd();
                     Service.AuthSoapHdValue.UserName = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("ENCRYPTED_SERVICE_USERNAME"));
                     Service.AuthSoapHdValue.Password = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("ENCRYPTED_SERVICE_PASSWORD"));
 
-                    LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.CLS_ProjectInfo TempInfo = Service.GetProject(System.Convert.ToInt32(ProjectId));
+                    LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.CLS_ProjectInfo TempInfo = Service.GetProject(System.Convert.ToInt32(ProjectId));
                     if (TempInfo == null)
                     {
                         throw new Exception(string.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", ProjectId));
@@ -677,13 +677,13 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                 LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo ProjectInfo = Project.GetProjectFromSys(System.Convert.ToInt32(ProjectId));
                 if (ProjectInfo == null)
                 {
-                    using (LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.Service Service = new LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.Service())
+                    using (LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.Service Service = new LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.Service())
                     {
-                        Service.AuthSoapHdValue = new LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.AuthSoapHd();
+                        Service.AuthSoapHdValue = new LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.AuthSoapHd();
                         Service.AuthSoapHdValue.UserName = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("ENCRYPTED_SERVICE_USERNAME"));
                         Service.AuthSoapHdValue.Password = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("ENCRYPTED_SERVICE_PASSWORD"));
 
-                        LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.CLS_ProjectInfo TempInfo = Service.GetProject(System.Convert.ToInt32(ProjectId));
+                        LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.CLS_ProjectInfo TempInfo = Service.GetProject(System.Convert.ToInt32(ProjectId));
                         if (TempInfo == null)
                         {
                             throw new Exception(string.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", ProjectId));
