@@ -103,7 +103,7 @@ Partial Class eBookGeneralRibbonForm
 
     End Sub
 
-    Protected Friend WithEvents RibbonControl As DevExpress.XtraBars.Ribbon.RibbonControl
+    Public WithEvents RibbonControl As DevExpress.XtraBars.Ribbon.RibbonControl
     Protected Friend WithEvents RibbonStatusBar As DevExpress.XtraBars.Ribbon.RibbonStatusBar
     Protected Friend WithEvents FormNameBarStaticItem As DevExpress.XtraBars.BarStaticItem
     Protected Friend WithEvents UserNameBarStaticItem As DevExpress.XtraBars.BarStaticItem

@@ -511,6 +511,19 @@ namespace AuditaNET.Forms.Paper
             }
         }
 
+        /// <summary>
+        /// The second export: asks for the workbook's path and exports the grid there through ExportToExceltoPdf2, as the
+        /// first export button does through ExportToExceltoPdf.
+        /// </summary>
+        private void ExportarExcel2(DevExpress.XtraGrid.Views.Grid.GridView DataView)
+        {
+            using (SaveFileDialog sfd = new SaveFileDialog() { Filter = "Excel (2010) (.xlsx)|*.xlsx" })
+            {
+                if (sfd.ShowDialog() != DialogResult.Cancel)
+                    ExportToExceltoPdf2(sfd.FileName, DataView, gridControl1, false);
+            }
+        }
+
         private void ExportToExceltoPdf2(string FileName, DevExpress.XtraGrid.Views.Grid.GridView DataView, GridControl GridC, bool AutoSize)
         {
             string Extension;

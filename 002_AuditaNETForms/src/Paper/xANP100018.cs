@@ -289,7 +289,7 @@ namespace AuditaNET.Forms.Paper
                 NewRow["Telefono"] = Row[DocColumnsContactos[5]];
                 NewRow["Correo"] = Row[DocColumnsContactos[6]];
 
-                _ = BookDataset.HeaderTable.Rows.Add(NewRow);
+                BookDataset.HeaderTable.Rows.Add(NewRow);
             }
 
             //Actualizar registro(s) de encabezado en la BD
@@ -316,7 +316,7 @@ namespace AuditaNET.Forms.Paper
             CLS_PProveedores_BAL ProveedoresBusiness = new();
 
             //Truncar tabla de Header y Detail
-            _ = ProveedoresBusiness.TruncateBook();
+            ProveedoresBusiness.TruncateBook();
 
             //Inicializar Dataset de eBook
             CLS_BookDataset BookDataset = new("PProveedor", "num_doc > 0");
@@ -348,7 +348,7 @@ namespace AuditaNET.Forms.Paper
                 NewRow["Email"] = Row[DocColumnsProveedores[11]];
                 NewRow["TipoRFC"] = ValidarTipoRFCProveedor(Row[DocColumnsProveedores[7]].ToString());
 
-                _ = BookDataset.HeaderTable.Rows.Add(NewRow);
+                BookDataset.HeaderTable.Rows.Add(NewRow);
             }
 
             //Actualizar registro(s) de encabezado en la BD

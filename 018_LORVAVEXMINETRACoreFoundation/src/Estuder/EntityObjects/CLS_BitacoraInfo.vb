@@ -48,6 +48,7 @@ Public Class CLS_BitacoraInfo
         [VerificacionCanceladosSAT] = 35
         [dashboards] = 36
         [eNasalib] = 37
+        [Modificar] = 38
     End Enum
 
     ''' <summary>

@@ -7,6 +7,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.Paper.Catalogo
     /// </summary>
     public class CLS_PProveedores_Info
     {
+        /// <summary>The kind of a supplier's RFC (its TipoRFC), as the catalogues' import window xANP100018 classifies it.</summary>
+        public enum TiposRFCP
+        {
+            TresCaracteres,
+            CuatroCaracteres
+        }
+
         public int Id { get; set; }
         public string Vendor { get; set; }
         public string Country { get; set; }
