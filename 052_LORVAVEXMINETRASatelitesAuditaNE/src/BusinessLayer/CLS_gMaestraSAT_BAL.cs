@@ -93,6 +93,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return m_gMaestraSATDAL.GetTableSchema(Book, tipo);
         }
 
+        /// <summary>
+        /// One day's CFDI of the SAT master with their withheld ISR and IVA, for the mass exports (AuditaNET's
+        /// xANU100010EM and xANU100010EEAV), through the master's data class; null when nothing matches.
+        /// </summary>
+        public DataTable GetEntityObjectsbyMesAñoExportExcelDaybyDay(string Mes, int Anio, bool IncludeXML, CLS_gMaestraSATFieldNames FieldName, string Origen, DateTime specificDay, string TipoComprobante, string RFCEmisorP, string RFCReceptorC)
+        {
+            return m_gMaestraSATDAL.GetEntityObjectsbyMesAñoExportExcelDaybyDay(Mes, Anio, IncludeXML, FieldName, Origen, specificDay, TipoComprobante, RFCEmisorP, RFCReceptorC);
+        }
+
         public new Facturak.Entity.CLS_gMaestraInfo GetEntityObjectByUUID(string UUID, string conn)
         {
             return m_gMaestraSATDAL.GetEntityObjectsByUUID(UUID, conn);

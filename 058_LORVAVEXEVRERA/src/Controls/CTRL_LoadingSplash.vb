@@ -231,6 +231,7 @@ Public Class CTRL_LoadingSplash
         Background = LoadingImage
         Angular = LoadingImage
         Always = LoadingImage
+        Common = LoadingImage
     End Enum
 #End Region
 

@@ -15,6 +15,8 @@ namespace DevExpress.XtraBars.Ribbon
 
         internal RibbonPage Page { get; set; }
         internal void Refresh() { if (Page != null) Page.Refresh(); }
+        /// <summary>The ribbon of the group's page; null while the group stands on none.</summary>
+        public RibbonControl Ribbon { get { return Page != null ? Page.Ribbon : null; } }
 
         public BarItemLinkCollection ItemLinks { get { return itemLinks; } }
         public string Name { get; set; }
