@@ -268,7 +268,7 @@ namespace AuditaNET.Forms.Utilerias
                         worksheetCell = 1;
                         for (int i = 0; i < row.ItemArray.Length; i++)
                         {
-                            worksheet.Cell(worksheetRow, worksheetCell).Value = row.ItemArray[i];
+                            worksheet.Cell(worksheetRow, worksheetCell).Value = XLCellValue.FromObject(row.ItemArray[i]);
                             worksheetCell++;
                             
                         }

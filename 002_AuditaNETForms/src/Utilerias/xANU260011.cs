@@ -197,7 +197,7 @@ namespace AuditaNET.Forms.Utilerias
                         i = 1;
                         for (int j = 0; j < rows.ItemArray.Length; j++)
                         {
-                            worksheet.Cell(index, i).Value = rows.ItemArray[j];
+                            worksheet.Cell(index, i).Value = XLCellValue.FromObject(rows.ItemArray[j]);
                             i++;
                         }
                         index++;

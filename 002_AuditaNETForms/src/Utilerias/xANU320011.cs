@@ -167,6 +167,39 @@ namespace AuditaNET.Forms.Utilerias
             
         }
       
+        /// <summary>
+        /// Validates the workbook: each sheet with rows is a day's report, named by its invoicing date, whose rows (in the
+        /// columns of TablaTemporal, the first row holding the titles) are checked against the SAT master of that day on a
+        /// tab of their own (CrearTab), one result table of listTable and one entry of ListFechas each.
+        /// </summary>
+        private void Validar(string archivo)
+        {
+            SpreadsheetGear.IWorkbook workbook = SpreadsheetGear.Factory.GetWorkbook(archivo);
+            DataSet hojas = workbook.GetDataSet(SpreadsheetGear.Data.GetDataFlags.FormattedText);
+            workbook.Close();
+            Pagina = 0;
+            foreach (DataTable hoja in hojas.Tables)
+            {
+                if (hoja.Rows.Count == 0)
+                    continue;
+                if (Pagina >= listTable.Count || !ValidarColumnas())
+                    break;
+                NameHoja = hoja.TableName;
+                FhaFacturacion = hoja.TableName;
+                ListFechas.Add(NameHoja);
+                TablaTemporal.Clear();
+                foreach (DataRow fila in hoja.Rows)
+                {
+                    DataRow row = TablaTemporal.NewRow();
+                    for (int c = 0; c < Math.Min(hoja.Columns.Count, TablaTemporal.Columns.Count); c++)
+                        row[c] = string.IsNullOrWhiteSpace(Convert.ToString(fila[c])) ? DBNull.Value : fila[c];
+                    TablaTemporal.Rows.Add(row);
+                }
+                CrearTab(TablaTemporal, NameHoja);
+                Pagina++;
+            }
+        }
+
         private void ClearTable()
         {
         foreach (DataTable Tabla in listTable )

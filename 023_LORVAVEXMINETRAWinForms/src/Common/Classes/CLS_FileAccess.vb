@@ -31,7 +31,7 @@ Namespace Common.Classes
         ''' <summary>
         ''' The file the user names to save, proposed as FileName; an empty string when the user cancels.
         ''' </summary>
-        Public Shared Function PerformSaveFileDialog(ByVal Title As String, ByVal Filter As String, ByVal DefaultExt As String, ByVal FileName As String) As String
+        Public Shared Function PerformSaveFileDialog(ByVal Title As String, ByVal Filter As String, ByVal DefaultExt As String, Optional ByVal FileName As String = "") As String
             Using dialog As New SaveFileDialog()
                 dialog.Title = Title
                 If Not String.IsNullOrEmpty(Filter) Then dialog.Filter = Filter
