@@ -58,7 +58,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 // The helper is started only when the automatic monitor is set to this process and
                 // the user holds the StartUpANT permission. A null permission set ends the call
                 // quietly.
-                if(GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.SATWSProcess)
+                if(GeneralConfigInfo.MonitorAutomatico == CLS_GeneralConfig_Info.TipoMonitor.Automatico)
                 {
                     //Verificar, obtener y establecer permisos
                     CLS_PERMISOS _Permisos = new CLS_PermissionBAL().GetUserPermissionsOverAuditaNet();
@@ -129,8 +129,8 @@ namespace AuditaNET.Forms.SATWSProcess
             private void LoadData()
             {
                 CLS_Solicitud_BAL MyBAL = new CLS_Solicitud_BAL();
-                // Requests with status Enviada or the raw value 15 are listed.
-                int[] Filtro = new int[] { ((int)SolicitudSAT.Status.Enviada), 15 };
+                // Requests with status Aceptada or the raw value 15 are listed.
+                int[] Filtro = new int[] { ((int)SolicitudSAT.Status.Aceptada), 15 };
                 List<CLS_SolicitudInfo> _DataSolicitudes = MyBAL.GetEntityObjectByEstatus(Filtro);
                 SolicitudGridControl.DataSource = _DataSolicitudes;
                 SolicitudGridControl.RefreshDataSource();
@@ -185,12 +185,12 @@ namespace AuditaNET.Forms.SATWSProcess
                             RFCEmisor = CompanyInfo.Rfc,
                             RFCReceptor = "",
                             TipoSolicitud = Requester.TipoDescargaMasivaTerceros.Metadata.ToString(),
-                            EstatusAuditaNET = SolicitudSAT.Status.NoEnviada
+                            EstatusAuditaNET = SolicitudSAT.Status.Nueva
                         };
                         CLS_SatCfdiDiario_BAL MyBAL = new CLS_SatCfdiDiario_BAL();
                         List<CLS_SatCfdiDiarioInfo> _DataSatCfdiDiario = MyBAL.GetEntityObjectByRankStatus(SATWSSolicitudInfo.FechaInicial,
                                                                                                            SATWSSolicitudInfo.FechaFinal,
-                                                                                                           (int)CLS_SatCfdiDiarioInfo.EstatusDownload.NoEnviado);
+                                                                                                           (int)CLS_SatCfdiDiarioInfo.TEstatus.NoExistente);
                         MessageToSplash("Enviando solicitud", "Verificando su existencia");
                         int _Id = 0;
                         string _Estatus = string.Empty;
@@ -254,7 +254,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         // other code saves nothing.
                         if (SATWSSolicitudInfo.CodEstatus == "5000")
                         {
-                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Enviada;
+                            SATWSSolicitudInfo.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                             MessageToSplash("Enviando solicitud", "Guardando solicitud localmente");
                             // The local save comes before the central one, so a central failure
                             // leaves a local record with no server copy. That case is only
