@@ -165,7 +165,7 @@ namespace AuditaNET.Classes
                                 LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gCom = CLS_IoXMLBAL.CreategComprobanteObject(null, gMaestra, 0);
                                 // Creando variable de comprobante.
                                 LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante();
-                                Comprobante comprobante32 = new Comprobante();
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
                                 string VersionComp = gMaestraSAT_BAL.GetVersionComprobante(gMaestra.XML);
                                 #region CFDi 3.3
 
@@ -226,7 +226,7 @@ namespace AuditaNET.Classes
                                     // receive that empty object.
                                     try
                                     {
-                                        comprobante32 = Comprobante.LoadFromFile(FileName);
+                                        comprobante32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FileName);
                                     }
                                     catch (Exception)
                                     {
@@ -325,12 +325,12 @@ namespace AuditaNET.Classes
                                         // The receipt builders take a 3.2 Comprobante. A 3.3
                                         // voucher is therefore copied into the 3.2 shape, with the
                                         // complement XML passed as it is.
-                                        ComprobanteTemp.Complemento = new ComprobanteComplemento();
+                                        ComprobanteTemp.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                                         ComprobanteTemp.Complemento.Any = comprobante.Complemento.Any;
-                                        ComprobanteTemp.Emisor = new ComprobanteEmisor();
+                                        ComprobanteTemp.Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor();
                                         ComprobanteTemp.Emisor.rfc = comprobante.Emisor.Rfc;
                                         ComprobanteTemp.Emisor.nombre = comprobante.Emisor.Nombre;
-                                        ComprobanteTemp.Receptor = new ComprobanteReceptor();
+                                        ComprobanteTemp.Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor();
                                         ComprobanteTemp.Receptor.rfc = comprobante.Receptor.Rfc;
                                         ComprobanteTemp.Receptor.nombre = comprobante.Receptor.Nombre;
                                         // The 3.3 receiver has no address, so every address field
@@ -356,10 +356,10 @@ namespace AuditaNET.Classes
                                         ComprobanteTemp.formaDePago = comprobante.FormaPago;
                                         ComprobanteTemp.subTotal = comprobante.SubTotal;
                                         ComprobanteTemp.total = comprobante.Total;
-                                        ComprobanteTemp.Conceptos = new List<ComprobanteConcepto>();
+                                        ComprobanteTemp.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto>();
                                         foreach (LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto con in comprobante.Conceptos)
                                         {
-                                            ComprobanteConcepto conTemp = new ComprobanteConcepto();
+                                            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto conTemp = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto();
                                             conTemp.cantidad = con.Cantidad;
                                             conTemp.descripcion = con.Descripcion;
                                             conTemp.importe = con.Importe;

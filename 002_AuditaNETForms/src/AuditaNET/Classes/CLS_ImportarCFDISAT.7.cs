@@ -526,17 +526,17 @@ namespace AuditaNET.Classes
                                             _cfdComprobante32.Complemento = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento();
                                             _cfdComprobante32.Complemento.Any = _cfdComprobante3_3.Complemento.Any;
 
-                                            _cfdComprobante32.Emisor = new ComprobanteEmisor();
+                                            _cfdComprobante32.Emisor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteEmisor();
                                             _cfdComprobante32.Emisor.rfc = _cfdComprobante3_3.Emisor.Rfc;
                                             _cfdComprobante32.Emisor.nombre = _cfdComprobante3_3.Emisor.Nombre;
 
-                                            _cfdComprobante32.Receptor = new ComprobanteReceptor();
+                                            _cfdComprobante32.Receptor = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor();
                                             _cfdComprobante32.Receptor.rfc = _cfdComprobante3_3.Receptor.Rfc;
                                             _cfdComprobante32.Receptor.nombre = _cfdComprobante3_3.Receptor.Nombre;
                                             // The 3.3 receiver has no address, so every address
                                             // field is set to an empty string instead of being
                                             // left null.
-                                            _cfdComprobante32.Receptor.Domicilio = new t_Ubicacion();
+                                            _cfdComprobante32.Receptor.Domicilio = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.t_Ubicacion();
                                             _cfdComprobante32.Receptor.Domicilio.calle = "";
                                             _cfdComprobante32.Receptor.Domicilio.noExterior = "";
                                             _cfdComprobante32.Receptor.Domicilio.noInterior = "";
@@ -558,11 +558,11 @@ namespace AuditaNET.Classes
                                             _cfdComprobante32.subTotal = _cfdComprobante3_3.SubTotal;
                                             _cfdComprobante32.total = _cfdComprobante3_3.Total;
 
-                                            _cfdComprobante32.Conceptos = new List<ComprobanteConcepto>();
+                                            _cfdComprobante32.Conceptos = new List<LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto>();
 
                                             foreach (var ioNomina in _cfdComprobante3_3.Conceptos)
                                             {
-                                                var _comprobanteConcepto = new ComprobanteConcepto();
+                                                var _comprobanteConcepto = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto();
 
                                                 _comprobanteConcepto.cantidad = ioNomina.Cantidad;
                                                 _comprobanteConcepto.descripcion = ioNomina.Descripcion;

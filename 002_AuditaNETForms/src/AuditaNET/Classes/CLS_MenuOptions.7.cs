@@ -132,7 +132,7 @@ namespace AuditaNET.Classes
 				string path = dlg2.SelectedPath;
 				if (!string.IsNullOrEmpty(path)) {
 					Cursor.Current = Cursors.WaitCursor;
-					var service = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.mx.com.dalvatix.www.DalvatixService();
+					var service = new DalvatixService();
 					var art69 = service.GetFull69();
 					var art69B = service.GetFull69B();
 					// se define la variable sb para poder realizar la escritura de archivo con formato
