@@ -309,7 +309,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                         // This first message marks the row as running until its result replaces
                         // it.
                         this.CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SETMESSAGE", MssgGral = "Ejecutando Proceso" });
-                        string ConnectionString = CLS_Excel.GetConnectionString(Convert.ToInt32(row["ProjectId"]));
+                        string ConnectionString = Classes.CLS_Functions.GetEbookConnectionString(Convert.ToInt32(row["ProjectId"]));
                         var CFDI_Process_BAL = new CLS_CFDI_Process_BAL() { ConnectionString = ConnectionString };
                         string message = string.Empty;
                         // Verify-only projects report whether duplicates exist without changing
