@@ -516,7 +516,7 @@ namespace AuditaNET.Forms
                             bitacoraInfo = new CLS_BitacoraInfo();
                             bitacoraInfo = bitacoraBAL.GetEntityObjects(index);
 
-                            Comprobante com = Comprobante.LoadFromFile(file.FullName);
+                            LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante com = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(file.FullName);
 
                             if (gMaestra == null)
                             {

@@ -1166,7 +1166,7 @@ namespace AuditaNET.Forms {
         private bool DowloadCerAndKey(CLS_FielTemporalInfo Fiel) {
             try {
                 CLS_FIEL_BAL BAL = new CLS_FIEL_BAL("");
-                CLS_FIEL_Info FielInfo = BAL.GetFiel();
+                var FielInfo = BAL.GetFiel();
                 if (FielInfo == null) { 
                     return false;
                 }

@@ -1443,7 +1443,7 @@ namespace AuditaNET.Forms
         {
             try
             {
-                LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_FIEL_Info info = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_FIEL_BAL("").GetFiel();
+                CLS_FIEL_Info info = new CLS_FIEL_BAL("").GetFiel();
                 if (info == null)
                 {
                     return false;

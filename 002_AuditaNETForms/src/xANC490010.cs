@@ -839,7 +839,7 @@ namespace AuditaNET.Forms
                                 // idComprobanteGuardado. This field is never assigned in the code
                                 // shown here.
                                 bitacorainfo = bitacoraBAL.GetEntityObjects(idComprobanteGuardado);
-                                Comprobante xmlInfo = Comprobante.LoadFromFile(file.FullName);
+                                LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante xmlInfo = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(file.FullName);
 
                                 if (gMaestro == null)
                                 {

@@ -719,7 +719,7 @@ namespace AuditaNET.Forms
                             _qRCodeBAL.BuildAndInsertQRCode(99, gMaestra.ID, gMaestra.Total, gMaestra.TipoDeCambio, gMaestra.VersionCFDI, comprobanteChild.SelloCFD, gMaestra.RFCEmisor, gMaestra.RFCReceptor, gMaestra.uuid, 2);
                         }
 
-                        var report = new LORVAVEX.MINETRA.WinForms.eBook.CLS_Report();
+                        var report = new LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report();
                         report.connectionString = CONFIG.SystemConnectionString;
                         report.PerformReport(reportEntity.Id, parameters, 0);
 
@@ -1106,11 +1106,11 @@ namespace AuditaNET.Forms
                             String rptRecibosAudtianetFilePath = reportBAL.GetRPTFilePath(Path.Combine(Environment.CurrentDirectory, "RPT"), reportSATRecibos.Id);
                             String rptAudtianetFilePath = reportBAL.GetRPTFilePath(Path.Combine(Environment.CurrentDirectory, "RPT"), reportSAT.Id);
 
-                            ReportDocument reportRecibosSATdocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptRecibosAudtianetFilePath, null);
-                            ReportDocument reportSATdocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptAudtianetFilePath, null);
+                            ReportDocument reportRecibosSATdocument = LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report.LoadRPT(rptRecibosAudtianetFilePath, null);
+                            ReportDocument reportSATdocument = LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report.LoadRPT(rptAudtianetFilePath, null);
 
-                            ReportDocument reportRecibosdocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptRecibosSATFilePath, null);
-                            ReportDocument reportdocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptSATFilePath, null);
+                            ReportDocument reportRecibosdocument = LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report.LoadRPT(rptRecibosSATFilePath, null);
+                            ReportDocument reportdocument = LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report.LoadRPT(rptSATFilePath, null);
 
                             for (int x = 0; x < TempGridCheckMarkSelection.SelectedCount; x++)
                             {

@@ -548,7 +548,7 @@ namespace AuditaNET.Forms
                             bsQRCodes.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
                         }
 
-                        LORVAVEX.MINETRA.WinForms.eBook.CLS_Report rEport = new LORVAVEX.MINETRA.WinForms.eBook.CLS_Report();
+                        LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report rEport = new LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report();
                         rEport.connectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
                         rEport.PerformReport(Report.Id, TempReportParameter, 0);
                         bsQRCodes.DeleteQRCode(99, gMaestraInfo.ID);

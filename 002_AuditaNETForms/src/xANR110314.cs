@@ -1253,7 +1253,7 @@ namespace AuditaNET.Forms
                                     Hashtable htCriteria = new Hashtable();
                                     htCriteria.Add("@gMaestraIds", gMaestraInfo.ID.ToString());
 
-                                    using (cryRpt = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptFilePath, htCriteria))
+                                    using (cryRpt = LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report.LoadRPT(rptFilePath, htCriteria))
                                     {
                                         cryRpt.ExportToDisk(ExportFormatType.PortableDocFormat, filePath);
                                     }

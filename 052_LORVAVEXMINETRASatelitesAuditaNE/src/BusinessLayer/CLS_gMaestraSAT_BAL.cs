@@ -12,7 +12,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
     /// Business class of the CFDI master downloaded from the SAT (book gMaestraSAT), written from its callers: Guardata's
     /// master business class working through CLS_gMaestraSAT_DAL, whose book and field names are the SAT book's.
     /// </summary>
-    public class CLS_gMaestraSAT_BAL : Guardata.Core.BusinessLayer.CLS_gMaestraBAL
+    public partial class CLS_gMaestraSAT_BAL : Guardata.Core.BusinessLayer.CLS_gMaestraBAL
     {
         private readonly CLS_gMaestraSAT_DAL m_gMaestraSATDAL = new CLS_gMaestraSAT_DAL();
         private readonly CLS_gMaestraSATFieldNames m_FieldNames = new CLS_gMaestraSATFieldNames();
