@@ -126,7 +126,7 @@ namespace AuditaNET.Forms.Articulo69
 
                     // Depending on the JustNew setting, the stored list is read back either with
                     // only new RFCs or with all of them.
-                    var xJustNew = JustNew == TypeMail.OnlyNewRFC;
+                    var xJustNew = JustNew == TypeMail.JustNew;
                     // Related invoices are loaded only when there are matches and the relation
                     // view is on. The first argument is 0 for the first article and 1 for any
                     // other.

@@ -298,7 +298,7 @@ namespace AuditaNET.Forms.Articulo69
                     frmModificarSucursal.ID_Empresa_Actual = Id_Empresa;
                     frmModificarSucursal.ID_Sucursal_Actual = ID_Sucursal;
                     frmModificarSucursal.Sucursal_Actual = Sucursal;
-                    frmModificarSucursal.Proyecto_Actual = Proyecto;
+                    frmModificarSucursal.Proyecto_Actual = Proyecto.ToString();
                     frmModificarSucursal.Division_Actual = Division;
                     // This expects the branch's ID_Empresa to exist in dtEmpresas. Otherwise index
                     // 0 throws and the catch shows it.

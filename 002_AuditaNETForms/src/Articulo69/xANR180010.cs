@@ -381,7 +381,7 @@ namespace AuditaNET.Forms.Articulo69
                         oGComprobanteInfo = (new CLS_gComproanteSAT_BAL()).GetEntityObject(oGMaestraInfo.ID);
                         if (oGComprobanteInfo != null)
                         {
-                            clsBalQRCode.BuildAndInsertQRCode(99, oGMaestraInfo.ID, oGMaestraInfo.Total, oGMaestraInfo.TipoDeCambio, oGMaestraInfo.VersionCFDI, oGComprobanteInfo.SelloCFD, oGMaestraInfo.RFCReceptor, oGMaestraInfo.uuid, 2);
+                            clsBalQRCode.BuildAndInsertQRCode(99, oGMaestraInfo.ID, (decimal)oGMaestraInfo.Total, (decimal)oGMaestraInfo.TipoDeCambio, oGMaestraInfo.VersionCFDI, oGComprobanteInfo.SelloCFD, oGMaestraInfo.RFCReceptor, oGMaestraInfo.uuid, 2);
                         }
 
                         CLS_Report oReport = new CLS_Report()
@@ -621,7 +621,7 @@ namespace AuditaNET.Forms.Articulo69
                                     // is deleted after the export in either case.
                                     if (gComprobanteInfo != null)
                                     {
-                                        clsBalQRCode.BuildAndInsertQRCode(99, oGMaestraInfo.ID, oGMaestraInfo.Total, oGMaestraInfo.TipoDeCambio, oGMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, oGMaestraInfo.RFCReceptor, oGMaestraInfo.uuid, 2);
+                                        clsBalQRCode.BuildAndInsertQRCode(99, oGMaestraInfo.ID, (decimal)oGMaestraInfo.Total, (decimal)oGMaestraInfo.TipoDeCambio, oGMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, oGMaestraInfo.RFCReceptor, oGMaestraInfo.uuid, 2);
                                     }
 
 

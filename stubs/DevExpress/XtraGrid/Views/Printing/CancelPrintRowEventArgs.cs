@@ -8,7 +8,7 @@ namespace DevExpress.XtraGrid.Views.Printing
         public int RowHandle { get; set; }
         public int Level { get; set; }
         public bool Cancel { get; set; }
-        public object PS { get; set; }
+        public DevExpress.XtraPrinting.PrintingSystemBase PS { get; set; }
         public object PrintingSystem { get; set; }
         public int Y { get; set; }
     }
