@@ -103,11 +103,11 @@ Partial Class eBookGeneralRibbonForm
 
     End Sub
 
-    Protected Friend WithEvents RibbonControl As DevExpress.XtraBars.Ribbon.RibbonControl
+    Public WithEvents RibbonControl As DevExpress.XtraBars.Ribbon.RibbonControl
     Protected Friend WithEvents RibbonStatusBar As DevExpress.XtraBars.Ribbon.RibbonStatusBar
     Protected Friend WithEvents FormNameBarStaticItem As DevExpress.XtraBars.BarStaticItem
     Protected Friend WithEvents UserNameBarStaticItem As DevExpress.XtraBars.BarStaticItem
-    Protected Friend WithEvents ProgramMessageBarStaticItem As DevExpress.XtraBars.BarStaticItem
+    Public WithEvents ProgramMessageBarStaticItem As DevExpress.XtraBars.BarStaticItem
     Protected Friend WithEvents ExitBarButtonItem As DevExpress.XtraBars.BarButtonItem
     Protected Friend WithEvents RepositoryItemProgressBar1 As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
     Protected Friend WithEvents ClientPanel As DevExpress.XtraEditors.PanelControl
