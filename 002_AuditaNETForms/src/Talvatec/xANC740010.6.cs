@@ -518,7 +518,7 @@ namespace AuditaNET.Forms.Talvatec
                     // The export type is forced to table output whatever the caller set, and the
                     // caller's settings object is changed in place.
                     ConfigExportToExcel.ExportTypeToExcel = CLS_ConfigExportExcel.ExportType.eTable;
-                    CLS_Excel.ExportReportToExcelToTable(CallBack, ConfigExportToExcel, dts);
+                    LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.ExportReportToExcelToTable(CallBack, ConfigExportToExcel, dts);
 
 
                 }

@@ -845,6 +845,61 @@ Namespace BusinessLayer
 
         End Function
 #End Region
+
+#Region "ExportReportToExcelToTable"
+        ''' <summary>
+        ''' Writes a report's rows to a workbook as one Excel table and returns the workbook's full name. The workbook
+        ''' stands in Config.DirectoryName (created when missing) and is named after Config.FileName, the company's RFC,
+        ''' the filter text and the period that the parameters named by ParameterNameStartDate/EndDate hold; an existing
+        ''' file of that name is replaced. Progress goes to CallBack when one is given. No rows write no file.
+        ''' </summary>
+        Public Shared Function ExportReportToExcelToTable(CallBack As BackgroundTask.CLS_BackgroundCallBack, Config As CLS_ConfigExportExcel, Data As DataTable) As String
+            If Config Is Nothing Then Throw New ArgumentNullException(NameOf(Config))
+            If Data Is Nothing OrElse Data.Rows.Count = 0 Then Return String.Empty
+
+            Dim nameParts As New List(Of String)
+            nameParts.Add(If(String.IsNullOrWhiteSpace(Config.FileName), "Reporte", Config.FileName.Trim()))
+            If Not String.IsNullOrWhiteSpace(Config.RFCCompany) Then nameParts.Add(Config.RFCCompany.Trim())
+            If Not String.IsNullOrWhiteSpace(Config.TextFilter) Then nameParts.Add(Config.TextFilter.Trim())
+            Dim period As String = PeriodText(Config, Config.ParameterNameStartDate)
+            Dim periodEnd As String = PeriodText(Config, Config.ParameterNameEndDate)
+            If period <> String.Empty AndAlso periodEnd <> String.Empty AndAlso periodEnd <> period Then period &= "-" & periodEnd
+            If period = String.Empty Then period = periodEnd
+            If period <> String.Empty Then nameParts.Add(period)
+            Dim name As String = String.Join("_", nameParts)
+            For Each c As Char In Path.GetInvalidFileNameChars()
+                name = name.Replace(c, "-"c)
+            Next
+
+            Dim folder As String = If(String.IsNullOrWhiteSpace(Config.DirectoryName), Directory.GetCurrentDirectory(), Config.DirectoryName)
+            If Not Directory.Exists(folder) Then Directory.CreateDirectory(folder)
+            Dim fullName As String = Path.Combine(folder, name & ".xlsx")
+
+            If CallBack IsNot Nothing Then CallBack.FireEvent(New BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "PROGRESS2", .StrValue = "Guardando información en disco"})
+            Using workbook As New XLWorkbook()
+                Dim sheetName As String = If(String.IsNullOrWhiteSpace(Config.TextFilter), "Reporte", Config.TextFilter.Trim())
+                For Each c As Char In New Char() {":"c, "\"c, "/"c, "?"c, "*"c, "["c, "]"c}
+                    sheetName = sheetName.Replace(c, "-"c)
+                Next
+                If sheetName.Length > 31 Then sheetName = sheetName.Substring(0, 31)
+                Dim sheet As IXLWorksheet = workbook.Worksheets.Add(sheetName)
+                sheet.Cell(1, 1).InsertTable(Data, "Reporte", True)
+                sheet.Columns().AdjustToContents()
+                If File.Exists(fullName) Then File.Delete(fullName)
+                workbook.SaveAs(fullName)
+            End Using
+            Return fullName
+        End Function
+
+        ''' <summary>The date that the named parameter holds, as yyyyMMdd, or its text; empty when it holds none.</summary>
+        Private Shared Function PeriodText(Config As CLS_ConfigExportExcel, ParameterName As String) As String
+            If Config.Parameters Is Nothing OrElse String.IsNullOrEmpty(ParameterName) OrElse Not Config.Parameters.ContainsKey(ParameterName) Then Return String.Empty
+            Dim value As Object = Config.Parameters(ParameterName)
+            If value Is Nothing OrElse value Is DBNull.Value Then Return String.Empty
+            If TypeOf value Is Date Then Return CDate(value).ToString("yyyyMMdd")
+            Return value.ToString()
+        End Function
+#End Region
     End Class
 
 End Namespace
