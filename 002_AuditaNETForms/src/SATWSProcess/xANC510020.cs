@@ -311,7 +311,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 int Anio = Convert.ToInt32(AniocomboBoxEdit.SelectedItem);
                 int Mes = MescomboBoxEdit.SelectedIndex;
 
-                DataSet ds = CfdiDiario.GetRelacionCFDI(Mes, Anio);
+                DataSet ds = CfdiDiario.GetRelacionCFDI(Mes, Anio, CallBack);
                 detalles = ds.Tables[1];
                 DataTable dataTablePrincipal = ds.Tables[0];
                 ReajustarRecomendaciones(dataTablePrincipal);

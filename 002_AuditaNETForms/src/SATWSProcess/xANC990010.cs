@@ -457,6 +457,44 @@ namespace AuditaNET.Forms.SATWSProcess
             }
         }
         /// <summary>
+        /// Writes each table of the query (one per project) to its own sheet of the workbook, named after the table,
+        /// on the export thread. In unattended runs with EnviarCorreo the workbook is then mailed (SendEmail, which
+        /// reads it from the report folder and closes the window).
+        /// </summary>
+        private void ExportToExcelMultiSheet(DataSet Tablas, string NombreArchivo, bool EnviarCorreo)
+        {
+            try
+            {
+                CallBack_ExcelMultiSheet.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "BEGIN" });
+                using (var libro = new ClosedXML.Excel.XLWorkbook())
+                {
+                    var nombres = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                    foreach (DataTable tabla in Tablas.Tables)
+                    {
+                        CallBack_ExcelMultiSheet.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SETSPLASH", MssgGral = "Exportando registros a excel...", MssgDet = tabla.TableName });
+                        string hoja = new string(tabla.TableName.Where(c => ":\\/?*[]".IndexOf(c) < 0).ToArray()).Trim();
+                        if (hoja.Length == 0) hoja = "Hoja";
+                        if (hoja.Length > 28) hoja = hoja.Substring(0, 28);
+                        string unica = hoja;
+                        for (int i = 2; !nombres.Add(unica); i++) unica = hoja + "_" + i;
+                        libro.Worksheets.Add(tabla, unica);
+                    }
+                    libro.SaveAs(NombreArchivo);
+                }
+                if (EnviarCorreo && IsAuto)
+                    SendEmail();
+            }
+            catch (Exception mi_excepcion)
+            {
+                CallBack_ExcelMultiSheet.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgGral = string.Format("ExportToExcelMultiSheet: {0}", mi_excepcion.Message) });
+            }
+            finally
+            {
+                CallBack_ExcelMultiSheet.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
+            }
+        }
+
+        /// <summary>
         /// Creates the wait form once and reuses it. It is shown only when not already visible.
         /// </summary>
         private void MessageToSplash(string _caption, string _description)

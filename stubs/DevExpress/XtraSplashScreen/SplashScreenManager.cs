@@ -25,6 +25,9 @@ namespace DevExpress.XtraSplashScreen
         public SplashScreenManager(Form parentForm, Type splashFormType, bool useFadeIn, bool useFadeOut, bool throwExceptionIfAlreadyOpened)
             : this(parentForm, splashFormType, useFadeIn, useFadeOut) { }
 
+        public SplashScreenManager(Type splashFormType, SplashFormProperties properties)
+            : this(properties != null ? properties.ParentForm : null, splashFormType, properties != null && properties.UseFadeInEffect, properties != null && properties.UseFadeOutEffect) { }
+
         /// <summary>The manager whose form is shown (the last one shown), or null.</summary>
         public static SplashScreenManager Default { get; private set; }
 

@@ -42,6 +42,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
         public CLS_Solicitud_BAL(){
             SolicitudDAL = new CLS_Solicitud_DAL();
         }
+
+        /// <summary>
+        /// Reads and writes the requests of the given database (a project's, as getConneccion builds it); an empty
+        /// string keeps the configured one.
+        /// </summary>
+        public CLS_Solicitud_BAL(string ConnectionString) : this()
+        {
+            if (!String.IsNullOrEmpty(ConnectionString))
+                this.ConnectionString = SolicitudDAL.ConnectionString = ConnectionString;
+        }
         #endregion
 
         #region Métodos Públicos
