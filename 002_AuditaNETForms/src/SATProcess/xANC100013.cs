@@ -402,7 +402,7 @@ namespace AuditaNET.Forms.SATProcess
             {
                 // The certificate and key are written to disk, and their paths are kept so that
                 // signing can read them and DeleteCerKey can remove them.
-                var obj_FielInfo = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_FIEL_BAL("").GetFiel();
+                var obj_FielInfo = new ConnectorSATCore.CLS_FIEL_BAL("").GetFiel();
 
                 if (obj_FielInfo == null)
                 {
