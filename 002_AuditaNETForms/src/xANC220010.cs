@@ -136,7 +136,7 @@ namespace AuditaNET.Forms
         /// </summary>
         public void ListarSucursales()
         {
-            CLS_SucursalBAL dboSucursales = new CLS_SucursalBAL();
+            var dboSucursales = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CLS_SucursalDAL();
             SucursalesInfo = dboSucursales.GetSucursales();
             if(SucursalesInfo != null)
             {

@@ -18,6 +18,17 @@ Namespace BusinessLayer
             Return dq.GetUserSucursal(Filtro)
         End Function
 
+        ''' <summary>Removes the rows that Filtro (a condition on the book's columns) selects; AuditaNET's user window (xANC220010) clears a user's rows before saving the checked ones.</summary>
+        Public Function DeleteByUser(ByVal Filtro As String) As Integer
+            Return dq.DeleteByUser(Filtro)
+        End Function
+
+        ''' <summary>Inserts a new row (Id 0) or rewrites a stored one.</summary>
+        Public Function Save(ByVal Info As CLS_UserSucursalInfo) As Integer
+            If Info.Id > 0 Then Return dq.Update(Info)
+            Return dq.Insert(Info)
+        End Function
+
         Public Const BookTemplateVersion As String = "1.0.0.0"
 
         ''' <summary>The book CLS_UserSucursalDAO reads and writes, with a template of its fields.</summary>

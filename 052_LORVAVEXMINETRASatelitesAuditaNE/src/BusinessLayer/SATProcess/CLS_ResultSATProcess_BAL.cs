@@ -12,7 +12,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
     /// <summary>
     /// The results of the SAT-portal sessions (book of CLS_ResultSATProcess_DAL, the columns it reads), written from the installer (ChkAuditaNET), which creates its book from GetBookStructure.
     /// </summary>
-    public class CLS_ResultSATProcess_BAL
+    public partial class CLS_ResultSATProcess_BAL
     {
         /// <summary>The found, downloaded and imported counts of the session, taken again from its CFDI.</summary>
         public static void UpdateAmounts(int SessionId)
