@@ -12,7 +12,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 	/// Reads the branch book through the master table; the connection string comes from the system
 	/// configuration when one is set, otherwise it stays null until a caller assigns it.
 	/// </summary>
-	internal class CLS_SucursalDAL
+	public class CLS_SucursalDAL
 	{
 		public const string m_BookNamePrefix = "Aud_Sucursales";
 
