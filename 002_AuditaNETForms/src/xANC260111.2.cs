@@ -115,8 +115,8 @@ namespace AuditaNET.Forms
                     if (CurrentSatellite == SatelliteType.AuditaNET)
                     {
                         this.Text = "Comprobantes con Pagos [SAT]";
-                        FieldsComprobante  = new CLS_gComprobanteSATFieldNames();
-                        FieldsMaestra      = new CLS_gMaestraSATFieldNames();
+                        FieldsComprobante  = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_gComprobanteSATFieldNames();
+                        FieldsMaestra      = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_gMaestraSATFieldNames();
                         FieldsPago         = new CLS_PagoSATFieldsName();
                         FieldsDocto        = new CLS_DoctoRelacionadoSATFieldsName();
                         m_gMaestraBAL      = new CLS_gMaestraSAT_BAL();

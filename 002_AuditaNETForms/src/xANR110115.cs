@@ -156,12 +156,12 @@ namespace AuditaNET.Forms
                 // Masking runs only when the user holds at least one of the three view
                 // permissions. Each origin is then masked on its own when its permission is
                 // missing.
-                if (permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerEmisionesAuditaNet] || permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerRecibidasAuditaNet] || permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerNominasAuditaNet])
+                if (permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_CLIENTES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_PROVEEDORES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_NOMINA])
                 {
                     foreach (DataRow dr in dt.Rows)
                     {
                         string origen = dr["ORIGEN"].ToString();
-                        if ((!permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerEmisionesAuditaNet]) && (origen == "Clientes"))
+                        if ((!permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_CLIENTES]) && (origen == "Clientes"))
                         {
                             // "*****" is a sentinel as well as a display value. The report, XML
                             // view and XML download all check RFCRECEPTOR for it and refuse or
@@ -169,13 +169,13 @@ namespace AuditaNET.Forms
                             dr["RFCRECEPTOR"] = "*****";
                             dr["RAZONSOCIALRECEPTOR"] = "*****";
                         }
-                        if ((!permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerRecibidasAuditaNet]) && (origen == "Proveedores"))
+                        if ((!permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_PROVEEDORES]) && (origen == "Proveedores"))
                         {
                             dr["RFCRECEPTOR"] = "*****";
                             dr["RAZONSOCIALRECEPTOR"] = "*****";
                         }
 
-                        if ((!permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerNominasAuditaNet]) && (origen == "Recibos de Nómina"))
+                        if ((!permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_NOMINA]) && (origen == "Recibos de Nómina"))
                         {
                             dr["RFCRECEPTOR"] = "*****";
                             dr["RAZONSOCIALRECEPTOR"] = "*****";
@@ -185,7 +185,7 @@ namespace AuditaNET.Forms
             }
             // Totals are refreshed only under the same permission condition. Otherwise the count
             // labels keep their previous text.
-            if (permisos != null && (permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerEmisionesAuditaNet] || permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerRecibidasAuditaNet] || permisos[(int)LORVAVEX.EVRERA.Classes.ComprobantePermisos.VerNominasAuditaNet]))
+            if (permisos != null && (permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_CLIENTES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_PROVEEDORES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_NOMINA]))
             {
                 GetTotals();
             }

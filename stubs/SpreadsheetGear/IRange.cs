@@ -7,6 +7,8 @@ namespace SpreadsheetGear
     {
         /// <summary>The range given in A1 notation ("B2" or "A1:C3"), relative to this range.</summary>
         IRange this[string address] { get; }
+        /// <summary>The rectangle from (row1, column1) to (row2, column2), zero-based offsets from this range's top-left cell.</summary>
+        IRange this[int row1, int column1, int row2, int column2] { get; }
         IRange Columns { get; }
         object Value { get; set; }
         /// <summary>Writes the column names in the first row and the rows below, from the range's top-left cell.</summary>

@@ -27,6 +27,11 @@ namespace SpreadsheetGear
             }
         }
 
+        public IRange this[int row1, int column1, int row2, int column2]
+        {
+            get { return new Range(sheet, top + row1, left + column1, top + row2, left + column2); }
+        }
+
         public IRange Columns => this;
 
         public object Value

@@ -193,6 +193,8 @@ Public Class CTRL_LoadingSplash
         ''' <summary>The loading styles Guardata names: its progress bar, else the loading image.</summary>
         eProgress = ProgressBar
         Regular = LoadingImage
+        ''' <summary>The loading image, as the eBook windows name it.</summary>
+        eBook = LoadingImage
         Square = LoadingImage
         Spring = LoadingImage
         SpinerPolygon = LoadingImage

@@ -9,7 +9,7 @@ namespace CrystalDecisions.CrystalReports.Engine
     /// A report file opened for use. The stand-in keeps the file name and the parameter values it
     /// is given; it reads no report layout and renders nothing.
     /// </summary>
-    public class ReportDocument : IDisposable
+    public class ReportDocument : System.ComponentModel.Component
     {
         public string FileName { get; private set; } = string.Empty;
 
@@ -95,10 +95,6 @@ namespace CrystalDecisions.CrystalReports.Engine
         }
 
         public void Close()
-        {
-        }
-
-        public void Dispose()
         {
         }
     }
