@@ -1153,7 +1153,7 @@ namespace AuditaNET.Forms
                                 }
                                 else
                                 {
-                                    comprobanteChild = new CLS_ComprobanteBAL().GetEntityObject(gMaestra.ID);
+                                    comprobanteChild = new CLS_gComprobanteBAL().GetEntityObject(gMaestra.ID);
                                 }
 
                                 if (comprobanteChild != null)
