@@ -215,7 +215,7 @@ namespace AuditaNET.Forms.CuadresGlobales
 		{
 			try
 			{
-				DataTable dtProject = new CLS_Solicitud_BAL().getAllUserDBCONSOFTconAuditaNet();
+				DataTable dtProject = new CLS_Solicitud_BAL().getAllUserDBMINETRAconAuditaNet();
 				DataRow row = dtProject.NewRow();
 				row["PROJECTNAME"] = "Todas Las Empresas";
 				row["PROJECTID"] = 0;

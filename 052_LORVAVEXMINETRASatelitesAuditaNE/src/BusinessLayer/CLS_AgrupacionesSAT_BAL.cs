@@ -27,6 +27,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return dq.GetAgrupacionSinClasificar(Origen, TipoComprobante);
         }
 
+        /// <summary>The book's groupings (the SAT classifications window's tree).</summary>
+        public List<Facturak.Entity.CLS_AgrupacionesInfo> GetEntityObjects()
+        {
+            return dq.GetEntityObjects();
+        }
+
+        /// <summary>Deletes the grouping; the rows deleted.</summary>
+        public int Delete(int Id)
+        {
+            return dq.Delete(Id);
+        }
+
         /// <summary>eFacturasCore's groupings book, under the SAT book's name and columns.</summary>
         public CLS_BookStructure GetBookStructure(string AssemblyName)
         {

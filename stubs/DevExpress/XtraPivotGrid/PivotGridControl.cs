@@ -89,6 +89,7 @@ namespace DevExpress.XtraPivotGrid
         }
 
         public void ExportToXlsx(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); Export.TableWriter.Write(h, r, filePath, "xlsx"); }
+        public void ExportToXlsx(string filePath, XtraPrinting.XlsxExportOptions options) { ExportToXlsx(filePath); }
         public void ExportToXls(string filePath) { List<string> h; List<object[]> r; Shown(out h, out r); Export.TableWriter.Write(h, r, filePath, "xls"); }
         public event PivotCustomAppearanceEventHandler CustomAppearance;
 

@@ -606,6 +606,30 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
             }
         }
 
+        /// <summary>
+        /// The user's projects that have AuditaNET registered (PROJECTNAME, PROJECTID) with each one's e-book connection
+        /// string (ConnectionString), kept only where that database can be reached and holds the SAT book gMaestraSAT,
+        /// as the windows that pick a company list them.
+        /// </summary>
+        public DataTable getAllUserDBMINETRAconAuditaNet()
+        {
+            DataTable projects = SolicitudDAL.getAllUserDBMINETRA();
+            List<int> withAuditaNET = CLS_Solicitud_DAL.GetProjectsIdPermitByUserInitials(gUsuario.Iniciales);
+            projects.Columns.Add("ConnectionString", typeof(string));
+            for (int i = projects.Rows.Count - 1; i >= 0; i--)
+            {
+                int id = Convert.ToInt32(projects.Rows[i]["PROJECTID"]);
+                var project = withAuditaNET.Contains(id) ? CLS_Solicitud_DAL.GetProjectInfoById(id) : null;
+                string connection = project == null ? null : SqlHelper.BuildSQLConnectionString(project.EbookServer, project.EbookUser, project.EbookPassword, project.EbookDatabase);
+                if (connection == null || !SqlHelper.VerifyDatabaseConnection(connection)
+                    || string.IsNullOrWhiteSpace(new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = connection }.GetHeaderTableName("gMaestraSAT")))
+                    projects.Rows.RemoveAt(i);
+                else
+                    projects.Rows[i]["ConnectionString"] = connection;
+            }
+            return projects;
+        }
+
         public CLS_SolicitudInfo GetEntityObject(Int64 Id){
             try {
                 return SolicitudDAL.GetEntityObject(Id);

@@ -96,6 +96,8 @@ Namespace eBook.EntityObjects.InternalBooks
             MinetraExe = Exe
             MinetraOption = ElementoDeMinetra
             PROCEDIMIENTO = StoredProcedure
+            ''' <summary>AuditaNET's report buttons of a classification (xANC320010): a Minetra element, the kind CLS_Process runs them as.</summary>
+            NH = ElementoDeMinetra
         End Enum
 
 
