@@ -192,15 +192,15 @@ namespace AuditaNET.Forms
                 {
                     if (_Permisos[0])
                     {
-                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'" + LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.BO_LibraryGuardata.gEnumOrigenes.Clientes.Value + "'" : "'" + LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.BO_LibraryGuardata.gEnumOrigenes.Clientes.Value + "'";
+                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'" + BO_LibraryGuardata.gEnumOrigenes.Clientes.Value + "'" : "'" + BO_LibraryGuardata.gEnumOrigenes.Clientes.Value + "'";
                     }
                     if (_Permisos[1])
                     {
-                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'" + LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.BO_LibraryGuardata.gEnumOrigenes.Proveedores.Value + "'" : "'" + LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.BO_LibraryGuardata.gEnumOrigenes.Proveedores.Value + "'";
+                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'" + BO_LibraryGuardata.gEnumOrigenes.Proveedores.Value + "'" : "'" + BO_LibraryGuardata.gEnumOrigenes.Proveedores.Value + "'";
                     }
                     if (_Permisos[2])
                     {
-                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'" + LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value + "'" : "'" + LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value + "'";
+                        OrigenlabelControl.Text += OrigenlabelControl.Text != string.Empty ? ",'" + BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value + "'" : "'" + BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value + "'";
                     }
                 }
             }
@@ -427,7 +427,7 @@ namespace AuditaNET.Forms
                     //cargar la tabla dinamica con los datos del año y mes                    
                     ctrL_GeneralAgrupacion1.m_anio = Convert.ToInt32(AnioSpinEdit.EditValue);
                     ctrL_GeneralAgrupacion1.m_Mes = MonthComboBoxEdit.SelectedItem.ToString();                    
-                    ctrL_GeneralAgrupacion1.LoadPivotGridData(m_gMaestraBAL.GetResumenMensual(Convert.ToInt32(AnioSpinEdit.EditValue), MonthComboBoxEdit.SelectedIndex + 1, OrigenlabelControl.Text));
+                    ctrL_GeneralAgrupacion1.LoadPivotGridData(m_gMaestraBAL.GetResumenMensual(Convert.ToInt32(AnioSpinEdit.EditValue), MonthComboBoxEdit.SelectedIndex + 1, false, OrigenlabelControl.Text));
 
                     ctrL_GeneralAgrupacion1.FocusedCellChanged();
                 }
@@ -827,7 +827,7 @@ namespace AuditaNET.Forms
                                         String strXML = oMaestraInfo.XML.Trim();
                                         strXML = Regex.Replace(strXML, @">\s+<", "><");
 
-                                        StreamWriter outputFile = new StreamWriter(Path.Combine(path, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(oMaestraInfo))));
+                                        StreamWriter outputFile = new StreamWriter(Path.Combine(path, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(oMaestraInfo, this.OutputNameFormat))));
                                         outputFile.Write(strXML);
                                         outputFile.Close();
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", oMaestraInfo.Serie, oMaestraInfo.Folio), "", 0, "Descarga OK", oMaestraInfo.Origen, "");

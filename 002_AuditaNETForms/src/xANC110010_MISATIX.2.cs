@@ -121,7 +121,7 @@ namespace AuditaNET.Forms
                     ctrL_GeneralAgrupacion1.LoadPivotGridData(
                    CurrentSettings_MISATIX.m_gMaestraBAL.GetResumenMensual(
                        Convert.ToInt32(AnioSpinEdit.EditValue),
-                       MonthComboBoxEdit.SelectedIndex + 1,
+                       MonthComboBoxEdit.SelectedIndex + 1, false,
                        OrigenlabelControl.Text)
                    );
 
@@ -602,7 +602,7 @@ namespace AuditaNET.Forms
                 DataTable dtResumenMensual =
                 gMaestraBAL.GetResumenMensual(
                     Anio,
-                    Mes,
+                    Mes, false,
                     Origen);
 
                 callback.FireEvent(new CLS_BackgroundResponseInfo()

@@ -116,7 +116,7 @@ namespace AuditaNET.Forms {
       /// </summary>
       private void SearchMonthlySummary(CLS_gMaestraBAL gMaestraBAL, int Anio, int Mes, string Origen) {
         try {
-          var DTB = gMaestraBAL.GetResumenMensual(Anio, Mes, Origen);
+          var DTB = gMaestraBAL.GetResumenMensual(Anio, Mes, false, Origen);
 
           callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED", Obj = DTB });
         } catch (Exception ex) {

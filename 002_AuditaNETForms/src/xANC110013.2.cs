@@ -68,7 +68,7 @@ namespace AuditaNET.Forms
                     ctrL_GeneralAgrupacion1.m_anio = Convert.ToInt32(AnioSpinEdit.EditValue);
                     ctrL_GeneralAgrupacion1.m_Mes = MonthComboBoxEdit.SelectedItem.ToString();
 
-                    ctrL_GeneralAgrupacion1.LoadPivotGridData(CurrentSettings.m_gMaestraBAL.GetResumenMensual(Convert.ToInt32(AnioSpinEdit.EditValue), (MonthComboBoxEdit.SelectedIndex + 1),
+                    ctrL_GeneralAgrupacion1.LoadPivotGridData(CurrentSettings.m_gMaestraBAL.GetResumenMensual(Convert.ToInt32(AnioSpinEdit.EditValue), (MonthComboBoxEdit.SelectedIndex + 1), false,
                     this.OrigenlabelControl.Text));
 
                     ctrL_GeneralAgrupacion1.FocusedCellChanged();
@@ -544,7 +544,7 @@ namespace AuditaNET.Forms
         {
             try
             {
-                DataTable response = gMaestraBAL.GetResumenMensual(Anio, Mes, Origen);
+                DataTable response = gMaestraBAL.GetResumenMensual(Anio, Mes, false, Origen);
 
                 callback.FireEvent(new CLS_BackgroundResponseInfo()
                 {

@@ -270,7 +270,7 @@ namespace AuditaNET.Forms
                 {
                     LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 Config99 = new LORVAVEX.EVRERA.BusinessLayer.CLS_Config99();
 
-                    LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ConnectionStringsInfo _connInfo = (Project.GetConnectionStringsObject(_projectInfo));
+                    CLS_ConnectionStringsInfo _connInfo = (Project.GetConnectionStringsObject(_projectInfo));
 
                     // This returns SystemConnectionString, while BuscaBaseDatosZalbeno reads
                     // DbSystem from the same object. Apart from that, the two methods follow the
@@ -308,7 +308,7 @@ namespace AuditaNET.Forms
                 {
                     LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 Config99 = new LORVAVEX.EVRERA.BusinessLayer.CLS_Config99();
 
-                    LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ConnectionStringsInfo _connInfo = (Project.GetConnectionStringsObject(_projectInfo));
+                    CLS_ConnectionStringsInfo _connInfo = (Project.GetConnectionStringsObject(_projectInfo));
 
                     return _connInfo.DbSystem;
 

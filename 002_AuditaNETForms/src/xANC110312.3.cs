@@ -382,8 +382,8 @@ namespace AuditaNET.Forms
                         // does not read those fields directly. SearchDateRange2 still reads
                         // valores and two controls directly, though.
                         string origenes = OrigenlabelControl.Text;
-                        GeneralSettings CurrentSettings_ = this.CurrentSettings;
-                        SatelliteType CurrentSatellite_ = this.CurrentSatellite;
+                        xANC110012.GeneralSettings CurrentSettings_ = this.CurrentSettings;
+                        xANC110012.SatelliteType CurrentSatellite_ = this.CurrentSatellite;
                         List<OrigenStruct> OrigenesConsultados_ = this.OrigenesConsultados;
                         // This argument is always true, but SearchDateRange2 filters on the field
                         // m_IsCancelledVisible instead. Load sets that field to false, so only
@@ -432,9 +432,9 @@ namespace AuditaNET.Forms
         private void SearchDateRange2(string origenes,
             List<CLS_AgrupacionesInfo> AgrupacionesList,
             List<OrigenStruct> OrigenesConsultados,
-            GeneralSettings CurrentSettings,
+            xANC110012.GeneralSettings CurrentSettings,
             string fechainicial, string fechafinal,
-             SatelliteType CurrentSatellite,
+             xANC110012.SatelliteType CurrentSatellite,
              bool IsCancelledVisible)
         {
             try

@@ -561,7 +561,7 @@ namespace AuditaNET.Forms
                                     // The session variables ID, issuer tax ID, UUID and total are
                                     // written to the SINF connection under the current session ID,
                                     // before the window closes.
-                                    LORVAVEX.MINETRA.CoreFoundation.eBook.CLS_SESS_VARS SESS_VARS = new LORVAVEX.MINETRA.CoreFoundation.eBook.CLS_SESS_VARS(SesionId.ToString());
+                                    LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS SESS_VARS = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_SESS_VARS(SesionId.ToString());
                                     SESS_VARS.ConnectionString = stringConexionSINF;
                                     SESS_VARS.putVar("ID_FIELD", gInfo.ID.ToString());
                                     SESS_VARS.putVar("RFCEmisor_FIELD", gInfo.RFCEmisor);

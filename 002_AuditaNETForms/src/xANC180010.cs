@@ -125,7 +125,7 @@ namespace AuditaNET.Forms
                     // employees.
                     if (String.Equals(this.Text, "Clientes"))
                     {
-                        LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Client BAL = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Client();
+                        LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client BAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client();
                         // The wait form may already be showing, so it is opened only when hidden
                         // and then reused for caption and progress.
                         if (!this.splashScreenManager1.IsSplashFormVisible)

@@ -354,7 +354,7 @@ namespace AuditaNET.Forms
                         // verifyLayout runs only in this branch; it also writes Productos.xml on
                         // the first save if the file is missing.
                         verifyLayout();
-                        var BAL = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.CLS_ProductBAL();
+                        var BAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_ProductBAL();
 
                         if (splashScreenManager1.IsSplashFormVisible == false)
                             splashScreenManager1.ShowWaitForm();

@@ -12,7 +12,7 @@ Namespace Business
     ''' </summary>
     Public Class CLS_AgrupacionesBAL
 
-        Private dq As New CLS_AgrupacionesDAL
+        Protected dq As New CLS_AgrupacionesDAL
 
         Public Property ConnectionString As String
             Get

@@ -10,7 +10,7 @@ Namespace Business
     ''' </summary>
     Public Class CLS_GruposNombresBAL
 
-        Private dq As New CLS_GruposNombresDAL
+        Protected dq As New CLS_GruposNombresDAL
 
         Public Overloads Function GetEntityObjects() As List(Of Entity.CLS_GruposNombresInfo)
             Return dq.GetEntityObjects()

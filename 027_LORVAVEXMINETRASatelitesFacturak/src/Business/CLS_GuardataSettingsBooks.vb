@@ -84,6 +84,11 @@ Namespace Business
             Return dq.Rows("[MultiEmpresa] = @Value", MultiEmpresa)
         End Function
 
+        ''' <summary>The FenreVik cancellation connections (those naming a cancellations table) of one kind (MultiEmpresa 1: multi-company), with their number.</summary>
+        Public Function GetEntityObjectListCancelados(ByVal MultiEmpresa As Integer) As DataTable
+            Return dq.Rows("[MultiEmpresa] = @Value AND ISNULL([TablaCancelaciones], '') <> ''", MultiEmpresa = 1)
+        End Function
+
         Public Function Save(ByVal Info As CLS_Conf_Import_SPInfo) As Integer
             Return dq.Save(Info, Info.Id)
         End Function

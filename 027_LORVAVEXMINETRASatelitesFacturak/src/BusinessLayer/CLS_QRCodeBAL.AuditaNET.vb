@@ -2,6 +2,11 @@ Namespace BusinessLayer
 
     Partial Public Class CLS_QRCodeBAL
 
+        ''' <summary>The mode a window names for the Direction it passes: the SAT's receipts of AuditaNET, 2, as its other windows pass it.</summary>
+        Public Enum QRCodeModesEnum
+            AUDITANETSAT = 2
+        End Enum
+
         ''' <summary>
         ''' Stores the QR code of a receipt downloaded from the SAT (book BookId, record Id), whose issuer is RfcEmisor
         ''' (not the company, as in the overload without it); the exchange rate, CFDI version and seal don't enter the

@@ -142,6 +142,9 @@ Namespace Data
                     If Row.Table.Columns.Contains("LayoutToUse") AndAlso Not IsDBNull(Row("LayoutToUse")) Then
                         .LayoutToUse = Row("LayoutToUse")
                     End If
+                    If Row.Table.Columns.Contains("TipoMigracion") AndAlso Not IsDBNull(Row("TipoMigracion")) Then
+                        .TipoMigracion = Row("TipoMigracion")
+                    End If
 
                 End With
 

@@ -6,15 +6,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
     /// <summary>
     /// The groupings of the SAT CFDIs (book gAgrupacionesSAT), written from its callers: eFacturasCore's groupings
-    /// through CLS_AgrupacionesSAT_DAL, with the SAT book's name and columns.
+    /// through CLS_AgrupacionesSAT_DAL, with the SAT book's name and columns (eFacturasCore's groupings business class
+    /// over the SAT book, as the viewers' settings hold it).
     /// </summary>
-    public class CLS_AgrupacionesSAT_BAL
+    public class CLS_AgrupacionesSAT_BAL : Facturak.Business.CLS_AgrupacionesBAL
     {
-        private readonly CLS_AgrupacionesSAT_DAL dq = new CLS_AgrupacionesSAT_DAL();
-
-        /// <summary>The default records of the book; as for eFacturasCore's groupings, none stand in the repository.</summary>
-        public void FillDefaulDataBase()
+        public CLS_AgrupacionesSAT_BAL()
         {
+            dq = new CLS_AgrupacionesSAT_DAL();
         }
 
         public List<Facturak.Entity.CLS_AgrupacionesInfo> GetAgreupacionesDefault()
@@ -22,13 +21,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return dq.GetAgreupacionesDefault();
         }
 
-        public Facturak.Entity.CLS_AgrupacionesInfo GetAgrupacionSinClasificar(string Origen, string TipoComprobante)
-        {
-            return dq.GetAgrupacionSinClasificar(Origen, TipoComprobante);
-        }
-
         /// <summary>eFacturasCore's groupings book, under the SAT book's name and columns.</summary>
-        public CLS_BookStructure GetBookStructure(string AssemblyName)
+        public new CLS_BookStructure GetBookStructure(string AssemblyName)
         {
             CLS_BookStructure structure = new Facturak.Business.CLS_AgrupacionesBAL().GetBookStructure(AssemblyName);
             structure.Book.Name = dq.BookName;

@@ -73,6 +73,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return dq.Insert(BitacoraInfo);
         }
 
+        /// <summary>The log entry of the Id (the data class of the SAT log reads it); null when none.</summary>
+        public Facturak.Entity.CLS_BitacoraInfo GetEntityObjects(int Id)
+        {
+            return dq.GetEntityObjects(Id);
+        }
+
         /// <summary>
         /// One entry of the SAT log from the windows' events (an XML downloaded, a report published...), by the signed-in
         /// user, now, in the log of the signed-in project's book.

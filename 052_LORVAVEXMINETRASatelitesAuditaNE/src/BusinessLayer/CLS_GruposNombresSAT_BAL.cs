@@ -5,14 +5,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 {
     /// <summary>
     /// The names of the SAT's CFDI groups (book of CLS_GruposNombresSAT_DAL), written from the installer and the SAT viewers
-    /// (xANC110012, xANC110013, xANC110312...).
+    /// (xANC110012, xANC110013, xANC110312...): eFacturasCore's group names business class over the SAT book, as the
+    /// viewers' settings hold it.
     /// </summary>
-    public class CLS_GruposNombresSAT_BAL
+    public class CLS_GruposNombresSAT_BAL : Facturak.Business.CLS_GruposNombresBAL
     {
-        private readonly CLS_GruposNombresSAT_DAL dq = new CLS_GruposNombresSAT_DAL();
+        public CLS_GruposNombresSAT_BAL()
+        {
+            dq = new CLS_GruposNombresSAT_DAL();
+        }
 
         /// <summary>eFacturasCore's book, under the SAT book's name and columns.</summary>
-        public CLS_BookStructure GetBookStructure(string AssemblyName)
+        public new CLS_BookStructure GetBookStructure(string AssemblyName)
         {
             return CLS_SATBookBuilder.ToSAT(new Facturak.Business.CLS_GruposNombresBAL().GetBookStructure(AssemblyName), dq.BookName);
         }

@@ -40,6 +40,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return fields;
         }
 
+        /// <summary>Whether the employee of the payroll receipt with the payroll key is unionised, as the receipt stores it; "" when no receipt has the key.</summary>
+        public string GetSindicalizado(string ClaveNomina)
+        {
+            string tableName = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(BookNameSAT);
+            if (string.IsNullOrEmpty(tableName))
+                return string.Empty;
+            System.Data.DataTable dt = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(string.Format("SELECT {0} FROM {1} WHERE NUM_DOC > 0 AND {2} = @ClaveNomina",
+                m_FieldNames.Sindicalizado, tableName, m_FieldNames.ClaveNomina), new System.Collections.Hashtable { { "@ClaveNomina", ClaveNomina } },
+                string.IsNullOrEmpty(ConnectionString) ? PROCNASA.GLOBAL.CONFIG.SystemConnectionString : ConnectionString, 90);
+            return dt.Rows.Count > 0 ? System.Convert.ToString(dt.Rows[0][0]) : string.Empty;
+        }
+
         public override CLS_BookStructure GetBookStructure(string AssemblyName)
         {
             CLS_BookStructure structure = base.GetBookStructure(AssemblyName);

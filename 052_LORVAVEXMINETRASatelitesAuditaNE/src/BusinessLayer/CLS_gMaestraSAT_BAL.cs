@@ -77,6 +77,42 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return m_gMaestraSATDAL.CreateComprobantesConPagoIndex();
         }
 
+        /// <summary>
+        /// Files the record under the year and month of the date the general settings name ("Fecha de Timbrado": the stamp
+        /// date, else the issue date), as the SAT imports file it, and saves it.
+        /// </summary>
+        public void ChangeDatetype(Facturak.Entity.CLS_gMaestraInfo gMaestraInfo, string TipoFecha)
+        {
+            DateTime fecha = TipoFecha == "Fecha de Timbrado" ? gMaestraInfo.FechaTimbrado : gMaestraInfo.FechaFacturacion;
+            gMaestraInfo.Año = fecha.Year;
+            gMaestraInfo.Mes = new CLS_IoXML_BAL().GetMonthName(fecha);
+            Save(gMaestraInfo);
+        }
+
+        /// <summary>The SAT book's cancelled CFDI of the origin between the dates (all of them when Verificar), for the FenreVik export.</summary>
+        public DataTable GetFacturasCanceladasFenreVik(string FHAINI, string FHAFIN, bool Verificar, string TipoComprobante, string RFCEmpresa, string ConexionExporacion, int IdConf)
+        {
+            return m_gMaestraSATDAL.GetFacturasCanceladasFenreVik(FHAINI, FHAFIN, Verificar, TipoComprobante, RFCEmpresa, ConexionExporacion, IdConf);
+        }
+
+        /// <summary>The columns of the FenreVik cancellations' table.</summary>
+        public DataTable GetStructureFenreVik()
+        {
+            return m_gMaestraSATDAL.GetStructureFenreVik();
+        }
+
+        /// <summary>The cancellations that FenreVik's Oracle table holds for the UUIDs of the query.</summary>
+        public DataTable GetCanceladosOracle(string m_Servidor, string m_protocolo, string m_puerto, string m_Service_Name, string m_database, string m_usuario, string m_password, string ListaUUIDs, DataTable DT_Aud, DevExpress.XtraSplashScreen.SplashScreenManager SP, string TablaCancelaciones)
+        {
+            return m_gMaestraSATDAL.GetCanceladosOracle(m_Servidor, m_protocolo, m_puerto, m_Service_Name, m_database, m_usuario, m_password, ListaUUIDs, DT_Aud, SP, TablaCancelaciones);
+        }
+
+        /// <summary>The month's summary of the SAT book (its data class's report; the SAT book has no cancelled-records switch).</summary>
+        public override DataTable GetResumenMensual(int Anio, int Mes, bool MostrarCancelados, string Origen)
+        {
+            return m_gMaestraSATDAL.GetResumenMensual(Anio, Mes, Origen);
+        }
+
         public void VerifyStoredProcedureComprobantesSAT()
         {
             m_gMaestraSATDAL.VerifyStoredProcedureComprobantesSAT();

@@ -1,4 +1,9 @@
+using System.Collections;
 using System.Collections.Generic;
+using System.Data;
+using LORVAVEX.EVRERA.BackgroundTask;
+using LORVAVEX.EVRERA.DataAccess;
+using static LORVAVEX.EVRERA.GLOBAL;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP;
@@ -44,6 +49,53 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
         public void verifyDefaultStoredProcedures()
         {
             DAL.VerifyStoredProcedureConciliacionManual();
+        }
+
+        /// <summary>The progress callback of the reconciliation (the data class reports through it).</summary>
+        public CLS_BackgroundCallBack CallBack
+        {
+            get { return DAL.CallBack; }
+            set { DAL.CallBack = value; }
+        }
+
+        /// <summary>
+        /// Reconciles the ERP payments of origin Tipo (payment dates inicio..final, all when empty; RFC, all when empty;
+        /// ISRFCorNDP "NDP" when RFC names a payment document) with the SAT's complements and saves the results in the
+        /// book. Answers the payments the SAT holds no complement for when SavePaymentsNotIssued, else the book's payments.
+        /// </summary>
+        public DataTable ConciliarPagos(string inicio, string final, string Tipo, string RFC, string ISRFCorNDP, bool SavePaymentsNotIssued)
+        {
+            DAL.ConciliarPagos(inicio, final, Tipo, RFC, ISRFCorNDP);
+            return SavePaymentsNotIssued ? GetReportPagosERPNoEmitidos(inicio, final, Tipo) : DAL.GetConciliacionPagos(inicio, final, Tipo).Tables["Pagos"];
+        }
+
+        /// <summary>The reconciled payments ("Pagos") and their invoices ("Facturas"); with SoloSAT "SI" only the payments the SAT holds.</summary>
+        public DataSet GetConciliacionPagos(string inicio, string final, string Tipo, string RFC, string ISRFCorNDP, string SoloSAT)
+        {
+            DataSet ds = DAL.GetConciliacionPagos(inicio, final, Tipo);
+            if (SoloSAT == "SI")
+            {
+                foreach (DataRow row in ds.Tables["Pagos"].Select("ExisteSAT = 0"))
+                {
+                    foreach (DataRow factura in row.GetChildRows("Facturas")) factura.Delete();
+                    row.Delete();
+                }
+                ds.AcceptChanges();
+            }
+            return ds;
+        }
+
+        /// <summary>The ERP payments of origin Tipo paid between inicio and final (all when empty) that the SAT holds no complement for.</summary>
+        public DataTable GetReportPagosERPNoEmitidos(string inicio, string final, string Tipo)
+        {
+            return new CLS_PagosERP_BAL().CargarReportePagosNoTimbrados(inicio, final, Tipo);
+        }
+
+        /// <summary>The SAT's invoices in instalments (PPD) of origin Tipo that no payment complement settles yet.</summary>
+        public DataTable GetReportFacturasERPNoEmitidos(string Tipo)
+        {
+            Hashtable parameters = new Hashtable { { "@FHAINI", "" }, { "@FHAFIN", "" }, { "@ORIGEN", Tipo } };
+            return SqlHelper.GetTableFromStoredProcedure("usp_RPT_FACTURAS_NOEMITIDOS_COMPLEMENTARIOS", parameters, CONFIG.SystemConnectionString, 3600);
         }
 
         private static readonly List<CLS_ReportQuestionInfo> RFCQuestion = new List<CLS_ReportQuestionInfo>();

@@ -44,6 +44,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
             };
         }
 
+        /// <summary>Every action taken on the payment (document number and UUID), newest first.</summary>
+        public DataTable GetHistorial(string NoDocumentoPago, string UUID)
+        {
+            string table = HeaderTableName();
+            if (string.IsNullOrEmpty(table))
+                return new DataTable();
+            Hashtable parameters = new Hashtable { { "@NoDocumentoPago", NoDocumentoPago }, { "@UUID", UUID } };
+            return PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(string.Format(
+                "SELECT NoDocumentoPago, UUID, Accion, Descripcion, MensajeAnterior, ErrorAnterior, FHA_ALTA, USUARIO FROM {0} WHERE NoDocumentoPago = @NoDocumentoPago AND UUID = @UUID ORDER BY FHA_ALTA DESC", table),
+                parameters, ConnectionString, 90);
+        }
+
         public int Insert(CLS_ConciliacionManualREP_Info Info)
         {
             List<CLS_FieldValues> columns = new List<CLS_FieldValues>

@@ -753,7 +753,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
         /// </summary>
         /// <param name="inicio">Fecha Inicial</param>
         /// <param name="final">Fecha Final</param>
-        public void ConciliarPagos(string inicio, string final, string Tipo, string RFC)
+        public void ConciliarPagos(string inicio, string final, string Tipo, string RFC, string ISRFCorNDP = "")
         {
             try
             {
@@ -777,7 +777,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
 
                 UExecParameter.Add("@TIPO", Tipo);
                 UExecParameter.Add("@RFC", RFC);
-                UExecParameter.Add("@ISRFCorNDP", "");
+                UExecParameter.Add("@ISRFCorNDP", ISRFCorNDP);
 
                 System.Data.DataTable dtIDsConciliados = SqlHelper.GetTableFromStoredProcedure(ProcedimientoConciliacion, UExecParameter, CONFIG.SystemConnectionString, 3600);
                 ;
@@ -2013,9 +2013,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
         }
 
         /// <summary>
-        /// Marca el pago como forzado y actualiza los estatus de SAT NotificarSAT y Mensajes
+        /// Marca el pago como forzado (o lo desmarca, Manual falso) y actualiza los estatus de SAT NotificarSAT y Mensajes
         /// </summary>
-        public int ActualizarMensajesREPConciliado(string NoDocumentoPago, string UUIDPago, string Mensaje, string Errores, string EstatusSAT, string EstatusDatosCorrectos)
+        public int ActualizarMensajesREPConciliado(string NoDocumentoPago, string UUIDPago, string Mensaje, string Errores, string EstatusSAT, string EstatusDatosCorrectos, bool Manual = true)
         {
             try
             {
@@ -2025,7 +2025,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 sbUpdate.AppendLine(string.Format("{0} = '{1}', ", PagoConciliadoInfo.Field.ErroresPago, EscapeSqlValue(Errores)));
                 sbUpdate.AppendLine(string.Format("{0} = '{1}', ", PagoConciliadoInfo.Field.ExisteSAT ,EscapeSqlValue(EstatusSAT)));
                 sbUpdate.AppendLine(string.Format("{0} = '{1}', ", PagoConciliadoInfo.Field.DatosCorrectos, EscapeSqlValue(EstatusDatosCorrectos)));
-                sbUpdate.AppendLine(string.Format("{0} = 1 ", PagoConciliadoInfo.Field.PagoConciliadoManual));
+                sbUpdate.AppendLine(string.Format("{0} = {1} ", PagoConciliadoInfo.Field.PagoConciliadoManual, Manual ? 1 : 0));
 
                 sbUpdate.AppendLine(string.Format("WHERE {0} > 0 AND {1} = '{2}' AND {3} = '{4}' ",
                     PagoConciliadoInfo.Field.NUM_DOC,

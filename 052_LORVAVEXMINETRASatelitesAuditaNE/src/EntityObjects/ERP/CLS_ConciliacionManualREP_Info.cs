@@ -1,3 +1,5 @@
+using System.Collections.Generic;
+
 namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ERP
 {
     /// <summary>
@@ -13,5 +15,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.ERP
         public string MensajeAnterior { get; set; }
         public string ErrorAnterior { get; set; }
         public string Accion { get; set; }
+        /// <summary>The payment's invoices that the action marked, with the messages it gave them.</summary>
+        public List<CLS_ConciliacionManualFacturasREP_Info> Detalles { get; set; } = new List<CLS_ConciliacionManualFacturasREP_Info>();
+    }
+
+    /// <summary>An invoice of a payment reconciled by hand, as the manual reconciliation window (xERP140011) reads it back.</summary>
+    public class CLS_ConciliacionManualFacturasREP_Info
+    {
+        public string FacturaUUID { get; set; }
+        public string Mensajes { get; set; }
+        public string Errores { get; set; }
     }
 }

@@ -36,6 +36,15 @@ Namespace eBook.BusinessLayer.DefaultBooks
             Return m_DataLayer.GetByNumEmpleado(NumEmpleado)
         End Function
 
+        ''' <summary>Updates the employee, or stores it when it has no number yet; returns its number.</summary>
+        Public Function Save(ByVal EmployeeInfo As CLS_EmployeeInfo) As Integer
+            If EmployeeInfo.Id > 0 Then
+                m_DataLayer.UpdateRecord(EmployeeInfo)
+                Return CInt(EmployeeInfo.Id)
+            End If
+            Return m_DataLayer.InsertRecord(EmployeeInfo)
+        End Function
+
         Private Class EmployeeDAL
             Inherits CLS_BookDAL(Of CLS_EmployeeInfo)
 

@@ -44,6 +44,15 @@ Namespace eBook.BusinessLayer.DefaultBooks
             Return Products
         End Function
 
+        ''' <summary>Updates the product, or stores it when it has no number yet; returns its number.</summary>
+        Public Function Save(ByVal Product As CLS_ProductInfo) As Integer
+            If Product.Id > 0 Then
+                m_DataLayer.UpdateRecord(Product)
+                Return CInt(Product.Id)
+            End If
+            Return m_DataLayer.InsertRecord(Product)
+        End Function
+
         ''' <summary>The products matching every property the filter sets (read outside the caller's transaction).</summary>
         Public Function FindBy(ByVal Filter As CLS_ProductInfo, Optional ByVal Transaction As Object = Nothing) As List(Of CLS_ProductInfo)
             Return m_DataLayer.Search(Filter)

@@ -52,6 +52,15 @@ Namespace eBook.BusinessLayer.DefaultBooks
             Return m_DataLayer.Search(Filter)
         End Function
 
+        ''' <summary>Updates the supplier, or stores it when it has no number yet; returns its number.</summary>
+        Public Function Save(ByVal SupplierInfo As CLS_SupplierInfo) As Integer
+            If SupplierInfo.Id > 0 Then
+                m_DataLayer.UpdateRecord(SupplierInfo)
+                Return CInt(SupplierInfo.Id)
+            End If
+            Return m_DataLayer.InsertRecord(SupplierInfo)
+        End Function
+
         ''' <summary>The book of the suppliers' users (eSupplierUser): the contacts' structure under that name.</summary>
         Public Function GetBookStructureSupplierUsers(ByVal AssemblyName As String) As CLS_BookStructure
             Dim Users As CLS_BookStructure = New EndUser().GetEndUserBookStructure(AssemblyName)

@@ -19,5 +19,11 @@ Namespace eBook.BusinessLayer.InternalBooks
         Public Function SatelliteIsInstalled(ByVal AssemblyName As String) As Boolean
             Return New CLS_AppExtAssemblyBookConfigDAL().GetEntityObjects(AssemblyName).Count > 0
         End Function
+
+        ''' <summary>The satellites (assemblies) that have installed books in the project of the configuration.</summary>
+        Public Shared Function GetInstalledAssemblies(ByVal Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99) As List(Of String)
+            Dim DAL As New CLS_AppExtAssemblyBookConfigDAL With {.ConnectionString = Config.SystemConnectionString}
+            Return DAL.GetAll().Select(Function(Info) Info.AssemblyName).Distinct().ToList()
+        End Function
     End Class
 End Namespace
