@@ -75,8 +75,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
             DataSet ds = DAL.GetConciliacionPagos(inicio, final, Tipo);
             if (SoloSAT == "SI")
             {
-                foreach (DataRow row in ds.Tables["Pagos"].Select("ExisteSAT = 0"))
+                foreach (DataRow row in ds.Tables["Pagos"].Rows)
                 {
+                    if (row["ExisteSAT"] != System.DBNull.Value && System.Convert.ToBoolean(row["ExisteSAT"]))
+                        continue;
                     foreach (DataRow factura in row.GetChildRows("Facturas")) factura.Delete();
                     row.Delete();
                 }
