@@ -101,11 +101,11 @@ namespace AuditaNET.Forms
                     if (CurrentSatellite == SatelliteType.AuditaNET)
                     {
                         LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL comprobantesBAL = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL();
-                        ListGeneral = comprobantesBAL.GetEntityObjectsbyMesAñoNewSP_AUD(Mes, Anio, false, "", DateTime.Now, DateTime.Now, false, skip, filas, origenes, AgrupacionIdList, IsCancelledVisible, ref this.callback2, pRFCReceptor, pRFCEmisor, pUUID);
+                        ListGeneral = (List<CLS_gMaestraInfo>)comprobantesBAL.GetEntityObjectsbyMesAñoNewSP(Mes, Anio, false, "", DateTime.Now, DateTime.Now, false, skip, filas, origenes, AgrupacionIdList, IsCancelledVisible, ref this.callback2, pRFCReceptor, pRFCEmisor, pUUID);
                     }
                     if (CurrentSatellite == SatelliteType.Guardata)
                     {
-                        ListGeneral = CurrentSettings.m_gMaestraBAL.GetEntityObjectsbyMesAñoNewSP(Mes, Anio, false, "", DateTime.Now, DateTime.Now, false, skip, filas, origenes, AgrupacionIdList, IsCancelledVisible, ref this.callback2, pRFCReceptor, pRFCEmisor, pUUID);
+                        ListGeneral = (List<CLS_gMaestraInfo>)CurrentSettings.m_gMaestraBAL.GetEntityObjectsbyMesAñoNewSP(Mes, Anio, false, "", DateTime.Now, DateTime.Now, false, skip, filas, origenes, AgrupacionIdList, IsCancelledVisible, ref this.callback2, pRFCReceptor, pRFCEmisor, pUUID);
                     }
 
                     // The page count is computed from the rows returned for this page, not from a
