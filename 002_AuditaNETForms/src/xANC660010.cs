@@ -24,7 +24,7 @@ namespace AuditaNET.Forms
 {
   public partial class xANC660010 : eBookGeneralRibbonForm
   {
-    CLS_ComplementosPagosBAL _PagosBAL;
+    CLS_ComplementosPagosSATBAL _PagosBAL;
     CLS_BackgroundCallBack CallBack;
     CTRL_LoadingSplash LoadingSplash;
 

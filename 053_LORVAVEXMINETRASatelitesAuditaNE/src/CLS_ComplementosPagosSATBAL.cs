@@ -13,7 +13,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
     /// Clase: CLS_ComplementosPagosSATBAL
     /// Comentario: Clase de lógica de negocios para los complementos de pago de SAT
     /// </summary>
-    public class CLS_ComplementosPagosSATBAL : CLS_ComplementosPagosBAL
+    public partial class CLS_ComplementosPagosSATBAL : CLS_ComplementosPagosBAL
     {
         #region Atributos y propiedades
 
