@@ -116,6 +116,29 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
         }
 
+        /// <summary>
+        /// One day's rows of the payment complements report of its month (the report of
+        /// GetOrCreateReporteComprobantesConPagoLineal, run with @ANIO and @MES), for xANC260111's export of a sheet per day.
+        /// </summary>
+        public DataTable GetComprobantesDetails(int Anio, int Mes, DateTime Fecha)
+        {
+            var report = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL().GetReport(GetOrCreateReporteComprobantesConPagoLineal());
+            if (report == null || string.IsNullOrEmpty(report.SQLStatement))
+                return null;
+            var parameters = new System.Collections.Hashtable { { "@ANIO", Anio }, { "@MES", Mes } };
+            DataTable month = SqlHelper.ExecuteDatatable(report.SQLStatement, parameters, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, 900);
+            if (month == null || !month.Columns.Contains("FechaPago"))
+                return month;
+            DataTable day = month.Clone();
+            foreach (DataRow row in month.Rows)
+            {
+                DateTime date;
+                if (row["FechaPago"] != DBNull.Value && DateTime.TryParse(Convert.ToString(row["FechaPago"]), out date) && date.Date == Fecha.Date)
+                    day.ImportRow(row);
+            }
+            return day;
+        }
+
         public List<string> getuuids(string fecha)
         {
             return m_gMaestraSATDAL.getuuids(fecha);
