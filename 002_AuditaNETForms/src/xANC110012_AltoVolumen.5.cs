@@ -67,10 +67,10 @@ namespace AuditaNET.Forms {
                             // Both reports are loaded once, before the loop, and reused for every
                             // row. Only the @gMaestraIds parameter changes between exports.
                             CrystalDecisions.CrystalReports.Engine.ReportDocument rdDocument =
-                                LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(RptFile, null);
+                                LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report.LoadRPT(RptFile, null);
 
                             CrystalDecisions.CrystalReports.Engine.ReportDocument rpdfDocument =
-                                LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(RptPDFFile, null);
+                                LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report.LoadRPT(RptPDFFile, null);
 
                             // The same csType must be passed both to BuildAndInsertQRCode and to
                             // DeleteQRCode. Otherwise the QR record inserted for a row would not

@@ -396,7 +396,7 @@ namespace AuditaNET.Forms.Talvatec
                 throw new Exception(string.Format("No fue posible encontrar la ayuda [{0}].", HelpName));
 
             // Manda a mostrar la Ayuda
-            LORVAVEX.MINETRA.WinForms.eBook.CLS_PERFORMHELP mHelp = new LORVAVEX.MINETRA.WinForms.eBook.CLS_PERFORMHELP(ControlTextBox, oTabEstInfo);
+            LORVAVEX.MINETRA.WinForms.eBOOK.CLS_PERFORMHELP mHelp = new LORVAVEX.MINETRA.WinForms.eBOOK.CLS_PERFORMHELP(ControlTextBox, oTabEstInfo);
             mHelp.PerformHelp();
         }
 

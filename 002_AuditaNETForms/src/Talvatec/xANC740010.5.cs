@@ -52,7 +52,7 @@ namespace AuditaNET.Forms.Talvatec
                         ServiceLicense.AuthSoapHdValue = new AuthSoapHd();
                         ServiceLicense.AuthSoapHdValue.UserName = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("<ENCRYPTED_LICENSE_SERVICE_USER>"));
                         ServiceLicense.AuthSoapHdValue.Password = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("<ENCRYPTED_LICENSE_SERVICE_PASSWORD>"));
-                        LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.CLS_ProjectInfo ProyectSelected = ServiceLicense.GetProject(Convert.ToInt32(ProjectID));
+                        LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.CLS_ProjectInfo ProyectSelected = ServiceLicense.GetProject(Convert.ToInt32(ProjectID));
 
                         if (ProyectSelected == null)
                         {
@@ -210,7 +210,7 @@ namespace AuditaNET.Forms.Talvatec
                     ServiceLicense.AuthSoapHdValue = new AuthSoapHd();
                     ServiceLicense.AuthSoapHdValue.UserName = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("<ENCRYPTED_LICENSE_SERVICE_USER>"));
                     ServiceLicense.AuthSoapHdValue.Password = CLS_Encryption.Encrypt(CLS_Encryption.AES256_Decrypt("<ENCRYPTED_LICENSE_SERVICE_PASSWORD>"));
-                    LORVAVEX.MINETRA.CoreFoundation.ConsoftLicenseService.CLS_ProjectInfo ProyectSelected = ServiceLicense.GetProject(Convert.ToInt32(ProjectId));
+                    LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.CLS_ProjectInfo ProyectSelected = ServiceLicense.GetProject(Convert.ToInt32(ProjectId));
 
                     if (ProyectSelected == null)
                     {
