@@ -393,6 +393,41 @@ public class CLS_SolicitudUsuario_BAL
     }
 
     /// <summary>
+    /// Lanzado desde Agendador de tareas
+    /// Tiene las Solicitudes SAT sin IdSolicitud
+    /// Los transforma en solicitudesusuario 
+    /// Agrega el nuevo nuevo idsolicitudusuario a la solicitud sat
+    /// (Joined here from 047's older copy of this class: in multi-company mode, MinetraCorp.sys beside the
+    /// program, every project the current user may see is processed on its own eBook database.)
+    /// </summary>
+    public static void ValidarSolicitudesSatExistentes()
+    {
+        try
+        {
+            if (System.IO.File.Exists(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MinetraCorp.sys")))
+            {
+                ProjectPermission ppall = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance().GetByUserInitials(gUsuario.Iniciales, "");
+                foreach (Project project in ppall.Projects)
+                {
+                    // Each company gets its own instance so its connection string does not
+                    // leak into the next.
+                    CLS_SolicitudUsuario_BAL SolicitdUsuarioBAL = new CLS_SolicitudUsuario_BAL(project.EbookConnectionString) { ConnectionString = project.EbookConnectionString };
+                    SolicitdUsuarioBAL.AsigSolicitudUsuariobySolcitudSAT();
+                }
+            }
+            else
+            {
+                CLS_SolicitudUsuario_BAL SolicitdUsuarioBAL = new CLS_SolicitudUsuario_BAL();
+                SolicitdUsuarioBAL.AsigSolicitudUsuariobySolcitudSAT();
+            }
+        }
+        catch (Exception ex)
+        {
+            throw new Exception("ValidarSolicitudesExistentes: " + ex.Message);
+        }
+    }
+
+    /// <summary>
     /// Recupera la cantidad de solicitudes del año y mes seleccionado que faltan por verificarse.
     /// </summary>
     /// <param name="anio">año seleccionado</param>
