@@ -466,7 +466,9 @@ namespace AuditaNET.Forms.SATWSProcess
 				}
 				string connectionString = CLS_Solicitud_BAL.getConneccion(IdProject);
 				CLS_VerificacionCFDIBAL Verificacion = new CLS_VerificacionCFDIBAL(connectionString);
-				return Verificacion.ExecuteVerificacionComprobantes(FechaInicial, FechaFinal);
+				Verificacion.ProjectID = IdProject;
+				Verificacion.Start(FechaInicial, FechaFinal);
+				return Verificacion.ServerZeroResult ?? "Se generaron 2 solicitud(es) usuario";
 			}
 			catch (Exception ex)
 			{
@@ -483,7 +485,9 @@ namespace AuditaNET.Forms.SATWSProcess
 				}
 				string connectionString = CLS_Solicitud_BAL.getConneccion(IdProject);
 				CLS_VerificacionCFDIBAL Verificacion = new CLS_VerificacionCFDIBAL(connectionString);
-				return Verificacion.ExecuteVerificacionComprobantes(FechaInicial, FechaFinal);
+				Verificacion.ProjectID = IdProject;
+				Verificacion.Start(FechaInicial, FechaFinal);
+				return Verificacion.ServerZeroResult ?? "Se generaron 2 solicitud(es) usuario";
 			}
 			catch (Exception ex)
 			{
@@ -509,7 +513,9 @@ namespace AuditaNET.Forms.SATWSProcess
 				}
 				string connectionString = CLS_Solicitud_BAL.getConneccion(IdProject);
 				CLS_VerificacionCFDIBAL Verificacion = new CLS_VerificacionCFDIBAL(connectionString);
-				return Verificacion.ExecuteVerificacionComprobantes(FechaInicial, FechaFinal);
+				Verificacion.ProjectID = IdProject;
+				Verificacion.Start(FechaInicial, FechaFinal);
+				return Verificacion.ServerZeroResult ?? "Se generaron 2 solicitud(es) usuario";
 			}
 			catch (Exception ex)
 			{
