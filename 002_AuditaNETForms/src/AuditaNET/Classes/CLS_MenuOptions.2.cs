@@ -955,7 +955,7 @@ namespace AuditaNET.Classes
                     ReporteGlobalERP(m_ParameterList);
                     break;
                 case "ANRE":
-                    xANC730010 ANRE = new xANC730010();
+                    Forms.Dalnolio.xANC730010 ANRE = new Forms.Dalnolio.xANC730010();
                     if (m_ParameterList != null)
                     {
                         // The origin is set only when exactly one parameter is given. "P" means
