@@ -883,6 +883,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
 
         public static string GetConnectionStringByProjectId(int projectId) => CLS_Solicitud_DAL.getProject(projectId);
 
+        /// <summary>The project's password database connection string (xANC720010's PHP metadata download).</summary>
+        public static string GetConnectionStringPass(int projectId) => CLS_Solicitud_DAL.getProjectPass(projectId);
+
         #endregion
     }
 }

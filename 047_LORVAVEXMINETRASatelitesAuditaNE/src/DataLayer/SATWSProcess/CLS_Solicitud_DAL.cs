@@ -914,6 +914,30 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         }
 
         /// <summary>
+        /// The project's password database connection string (the SAT web-service metadata window xANC720010 sets
+        /// it before the PHP download), built as getProject builds the eBook one. Empty when the project id is not found.
+        /// </summary>
+        public static String getProjectPass(int projectID)
+        {
+            try
+            {
+                if (!File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, @"MinetraCorp.sys")))
+                    throw new Exception();
+
+                CONFIG_CORP = new CLS_ConfigCorp("MinetraCorp", AppDomain.CurrentDomain.BaseDirectory);
+                CONFIG_CORP.LoadXMLSchema();
+                CONFIG_CORP.Read();
+
+                CLS_ProjectInfo projectInf = GetProjectInfoById(projectID);
+                return projectInf == null ? String.Empty : SqlHelper.BuildSQLConnectionString(projectInf.PasswordServer, projectInf.PasswordUser, projectInf.PasswordPassword, projectInf.PasswordDatabase);
+            }
+            catch (Exception ex)
+            {
+                throw new Exception(String.Format("getProjectPass: {0}", ex));
+            }
+        }
+
+        /// <summary>
         /// Reads one project row with its credentials decrypted, or returns null. It relies on
         /// CONFIG_CORP having been loaded beforehand, since it does not read the configuration
         /// itself.
