@@ -264,7 +264,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 {
                     ProjectId = int.Parse(ProjectsLookUpEdit.EditValue.ToString());
                     strConnection = CLS_Solicitud_BAL.getConneccion(ProjectId);
-                    AnalisisMetadatos = new CLS_AnalisisMetadatos(strConnection, ProjectId.ToString());
+                    AnalisisMetadatos = new CLS_AnalisisMetadatos(strConnection) { ConnectionString = strConnection };
                     dbMetadatosDAL = new CLS_dbMetadatos_DAL(strConnection);
                     gMetadatosSATBAL = new CLS_MetadatosSAT_BAL(strConnection);
                 }
@@ -273,7 +273,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     ProjectId = int.Parse(ProjectsLookUpEdit.EditValue.ToString());
                     DataRow ProjImpo = CLS_Funciones.GetProjectsEBookInfoByProjectSys().Select($"PROJECTID = '{ProjectId}'")?[0];
                     strConnection = ProjImpo?["ConnectionString"]?.ToString();
-                    AnalisisMetadatos = new CLS_AnalisisMetadatos(strConnection, ProjectId.ToString());
+                    AnalisisMetadatos = new CLS_AnalisisMetadatos(strConnection) { ConnectionString = strConnection };
                     dbMetadatosDAL = new CLS_dbMetadatos_DAL(strConnection);
                     gMetadatosSATBAL = new CLS_MetadatosSAT_BAL(strConnection);
                 }
@@ -281,7 +281,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 {
                     ProjectId = Convert.ToInt32(CONFIG.ProjectCode);
                     strConnection = CONFIG.SystemConnectionString;
-                    AnalisisMetadatos = new CLS_AnalisisMetadatos("", "");
+                    AnalisisMetadatos = new CLS_AnalisisMetadatos("");
                     dbMetadatosDAL = new CLS_dbMetadatos_DAL("");
                     gMetadatosSATBAL = new CLS_MetadatosSAT_BAL("");
                 }
@@ -307,7 +307,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 if (Result == DialogResult.Yes)
                 {
                     //Llenado del Objeto de Solicitud
-                    CLS_SolicitudInfo SolInfo = new CLS_SolicitudInfo();
+                    var SolInfo = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo();
                     // SetMonth returns 0 for a name it does not know, and a month of 0 makes this
                     // constructor throw.
                     SolInfo.FechaInicial = new DateTime(Year, SetMonth(Mes), 1);
@@ -327,12 +327,12 @@ namespace AuditaNET.Forms.SATWSProcess
                     if (TipoProcess.ToUpper() == "EMITIDOS")
                     {
                         SolInfo.RFCEmisor = CompanyInfo.Rfc;
-                        AnalisisMetadatos.Tipo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SatCfdiDiarioInfo.Tipo.EMITIDOS;
+                        AnalisisMetadatos.Tipo = SATProcessCore.EntityObjects.SATWSProcess.CLS_SatCfdiDiarioInfo.Tipo.EMITIDOS;
                     }
                     else
                     {
                         SolInfo.RFCReceptor = CompanyInfo.Rfc;
-                        AnalisisMetadatos.Tipo = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SatCfdiDiarioInfo.Tipo.RECIBIDOS;
+                        AnalisisMetadatos.Tipo = SATProcessCore.EntityObjects.SATWSProcess.CLS_SatCfdiDiarioInfo.Tipo.RECIBIDOS;
                     }
                     
 
@@ -340,7 +340,9 @@ namespace AuditaNET.Forms.SATWSProcess
                     splashScreen.SetWaitFormCaption("Importando Metadatos");
                     splashScreen.SetWaitFormDescription($"{TipoProcess} del mes de {Mes} de {Year}");
 
-                    AnalisisMetadatos.StartProcess(SolInfo);
+                    AnalisisMetadatos.InitialDate = SolInfo.FechaInicial;
+                    AnalisisMetadatos.FinalDate = SolInfo.FechaFinal;
+                    AnalisisMetadatos.StartProcess(ConnectorSATCore.EntityObjects.Enumeradores.Estado_Comprobante.Todos, true);
 
                     DataTable Tabla = AnalisisMetadatos.TablaTemporal;
 
@@ -445,7 +447,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         OutputFolder = Path.Combine(Environment.CurrentDirectory, "TempPHP"),
                         Rfc = CompanyInfo.Rfc,
                         CerFolder = Path.Combine(Environment.CurrentDirectory, "TempPHP", "FIEL"),
-                        Ciec = AuditaNETFunctions.GetCiec(),
+                        Ciec = new CLS_GeneralConfig_BAL(strConnection).GetGeneralConfigInfo().ContrasenaSAT,
                         TypeDownloand = TypeDownloand.XML
                     };
 

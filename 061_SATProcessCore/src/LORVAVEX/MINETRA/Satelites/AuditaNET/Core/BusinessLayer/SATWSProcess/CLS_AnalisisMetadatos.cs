@@ -136,7 +136,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             }
         }
 
-        private DataTable TablaTemporal = new DataTable();
+        public DataTable TablaTemporal = new DataTable();
         /// <summary>
         /// Entry point for a full run: all invoice states, with the metadata imported into the
         /// daily counts.
