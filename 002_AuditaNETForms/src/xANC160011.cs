@@ -293,7 +293,7 @@ namespace AuditaNET.Forms
                         row["ResultMessage"] = "Procesando...";
                         // Procedemos a guardar el Comprobante Fiscal.
                         CLS_gMaestraInfo gMaestraObject = CLS_IoXMLBAL.CreategMaestraObject(row);
-                        var comprobanteCfdv32 = Comprobante.LoadFromFile(row["FullFileName"].ToString());
+                        var comprobanteCfdv32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(row["FullFileName"].ToString());
                         if (gMaestraObject == null)
                         {
                             throw new Exception("No he podido crear el objeto gMaestraInfo");

@@ -401,10 +401,10 @@ namespace AuditaNET.Forms
                         gComprobante = (new CLS_gComproanteSAT_BAL()).GetEntityObject(gMaestraInfo.ID);
 
                         // A QR code is built only for the first row's ID, before the report runs.
-                        // It is removed again after PerformReport returns. The version is fixed at
-                        // v33 whatever VersionCFDI holds.
+                        // It is removed again after PerformReport returns. It is stored under the SAT
+                        // book's key (99), as the other SAT master windows store it.
                         if (gComprobante != null)
-                            qRCodeBAL.BuildAndInsertQRCode(SAT_VERSION.v33, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobante.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
+                            qRCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobante.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
 
                             CLS_Report cReport = new CLS_Report()
                         {
@@ -412,7 +412,7 @@ namespace AuditaNET.Forms
                         };
                         cReport.PerformReport(reportInfo.Id, values, 0);
 
-                        qRCodeBAL.DeleteQRCode(SAT_VERSION.v33, gMaestraInfo.ID);
+                        qRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
                         
                     }
                 }

@@ -1167,5 +1167,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties {
                 return ResourceManager.GetString("script_gMaestraSAT_NUM_DOCs", resourceCulture);
             }
         }
+        
+        internal static string AuditoriaNuevo_OPT {
+            get {
+                return ResourceManager.GetString("AuditoriaNuevo_OPT", resourceCulture);
+            }
+        }
     }
 }

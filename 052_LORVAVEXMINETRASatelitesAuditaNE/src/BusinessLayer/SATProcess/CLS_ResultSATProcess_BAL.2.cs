@@ -52,5 +52,25 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             body.AppendLine("<p>@COMMENTS</p>");
             return body.ToString();
         }
+
+        /// <summary>
+        /// Stores the result row of a SAT-portal session as it starts (AuditaNET's portal download windows call it
+        /// once the process row has its Id): the process's settings, keyed by the process Id as its session.
+        /// Returns the result's folio.
+        /// </summary>
+        public static int SaveFomSATProcess(CLS_SATProcess_Info Process)
+        {
+            var info = new CLS_ResultSATProcess_Info
+            {
+                SessionId = Process.Id, ProcessUser = Process.ProcessUser, InitialDate = Process.InitialDate,
+                FinalDate = Process.FinalDate, StartOn = Process.StartOn, EndOn = Process.EndOn,
+                SaveInvoice = Process.SaveInvoice, SaveReceived = Process.SaveReceived, Complement = Process.Complement,
+                Overwrite = Process.Overwrite, ImportClients = Process.ImportClients, ImportSuppliers = Process.ImportSuppliers,
+                ImportProducts = Process.ImportProducts, ImportEmployes = Process.ImportEmployes,
+                ImportSuplierProduct = Process.ImportSuplierProduct, ImportEmployesProduct = Process.ImportEmployesProduct,
+                KeepFiles = Process.KeepFiles, Comments = Process.Comments
+            };
+            return new CLS_ResultSATProcess_BAL().Save(info);
+        }
     }
 }
