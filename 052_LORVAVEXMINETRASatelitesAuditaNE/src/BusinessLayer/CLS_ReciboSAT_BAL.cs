@@ -67,22 +67,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         /// </summary>
         public int GetOrCreateReportReporteNominasImportadasSAT()
         {
-            const string reportName = "NominasImportadasSAT";
-            string tableName = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(BookNameSAT);
-            CLS_ReportBAL reportBAL = new CLS_ReportBAL();
-            LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo reportInfo = reportBAL.GetReport(reportName);
-            if (reportInfo == null || reportInfo.Id <= 0)
-                reportInfo = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo();
-            reportInfo.Name = reportName;
-            reportInfo.Description = "Nóminas importadas del SAT.";
-            reportInfo.ReportType = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo.eReportType.SQL;
-            reportInfo.SQLStatement = string.Format("SELECT * FROM {0} WHERE NUM_DOC > 0", tableName);
-            int currentReportId = 0;
-            if (reportInfo.ActualizarPorChk)
-                currentReportId = reportBAL.Save(reportInfo, new List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo>());
-            if (reportInfo.Id > 0)
-                currentReportId = reportInfo.Id;
-            return currentReportId;
+            return CLS_gMaestraSAT_BAL.GetOrCreateSQLReport("NominasImportadasSAT", "Nóminas importadas del SAT.", BookNameSAT, "SELECT * FROM {0} WHERE NUM_DOC > 0");
         }
     }
 }

@@ -95,9 +95,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         "SELECT RFCSolicitante, FechaSolicitud, IdSolicitud, TipoSolicitud, FechaInicial, FechaFinal, EstatusAuditaNET, Mensaje FROM {0} WHERE NUM_DOC > 0 ORDER BY RFCSolicitante, FechaSolicitud");
         }
 
-        /// <summary>A report of one SQL statement over a book's header table, created once and refreshed while the
-        /// report lets the installer update it, as the SAT payroll receipts' report is; returns its Id.</summary>
-        private static int GetOrCreateSQLReport(string reportName, string description, string bookName, string statement)
+        /// <summary>A report of one SQL statement over a book's header table ({0} in the statement), created once and
+        /// refreshed while the report lets the installer update it; returns its Id.</summary>
+        internal static int GetOrCreateSQLReport(string reportName, string description, string bookName, string statement)
         {
             string tableName = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(bookName);
             LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL reportBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL();
