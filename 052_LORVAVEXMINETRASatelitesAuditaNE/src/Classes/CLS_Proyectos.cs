@@ -82,9 +82,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
         /// <summary>The projects of Projects.sys (columns Id and Proyecto).</summary>
         public DataTable GetProjects()
         {
-            DataTable projects = new DataTable();
-            projects.Columns.Add("Id", typeof(int));
-            projects.Columns.Add("Proyecto", typeof(string));
+            DataTable projects = NewProjectList();
             List<CLS_ProjectInfo> list = new CLS_Project().DeserializeProjects();
             if (list != null)
                 foreach (CLS_ProjectInfo project in list)
@@ -94,12 +92,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
 
         private static DataTable AsProjectList(DataTable source, string idColumn, string nameColumn)
         {
-            DataTable projects = new DataTable();
-            projects.Columns.Add("Id", typeof(int));
-            projects.Columns.Add("Proyecto", typeof(string));
+            DataTable projects = NewProjectList();
             if (source != null)
                 foreach (DataRow row in source.Rows)
                     projects.Rows.Add(Convert.ToInt32(row[idColumn]), Convert.ToString(row[nameColumn]));
+            return projects;
+        }
+
+        /// <summary>An empty list of projects, with the columns the windows bind to.</summary>
+        private static DataTable NewProjectList()
+        {
+            DataTable projects = new DataTable();
+            projects.Columns.Add("Id", typeof(int));
+            projects.Columns.Add("Proyecto", typeof(string));
             return projects;
         }
     }
