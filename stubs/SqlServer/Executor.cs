@@ -1,7 +1,8 @@
 // Stand-in for SQL Server: runs parsed T-SQL statements. Control flow, variables and stored
 // procedures are run here; every query is rewritten for SQLite and run there, with the variables
 // bound as SQLite parameters, and its rows are typed from the columns' declared types. ALTER TABLE
-// ... ALTER COLUMN only checks that the column exists.
+// ... ALTER COLUMN only checks that the column exists. A table-valued parameter is a temporary table of its
+// type's columns, which the procedure's body reads under the parameter's name.
 using System.Globalization;
 using Microsoft.Data.Sqlite;
 
@@ -11,6 +12,7 @@ sealed class Variable
 {
     public string Type;
     public object Value;   // as SQLite stores it: long, double, string, byte[] or null
+    public string Table;   // a table-valued parameter: the temporary table that holds its rows
 }
 
 sealed class ReturnSignal : Exception { public int Value; public ReturnSignal(int v) { Value = v; } }
@@ -114,6 +116,11 @@ sealed class Executor
         {
             var p = ps[k];
             var a = args.FirstOrDefault(x => Same(x.Name, p.Name)) ?? (k < positional.Count ? positional[k] : null);
+            if (_s.TableType(p.Type) is { } tableType)
+            {
+                scope[p.Name] = new Variable { Type = p.Type, Table = TableParameter(p.Name, tableType.Columns, a?.Value as List<object[]>) };
+                continue;
+            }
             object v;
             if (a != null && !a.IsDefault) v = Coerce(p.Type, SqlValues.ToSqlite(a.Value));
             else if (p.Default != null) v = Coerce(p.Type, Eval(p.Default, NewScope()));
@@ -128,13 +135,34 @@ sealed class Executor
             foreach (var st in TSqlParser.Parse(proc.Body)) Run(st, scope);
         }
         catch (ReturnSignal r) { ret = r.Value; }
-        finally { _sink.ProcDepth--; }
+        finally
+        {
+            _sink.ProcDepth--;
+            foreach (var t in scope.Values.Where(x => x.Table != null)) _s.NonQuery($"DROP TABLE IF EXISTS temp.\"{t.Table}\"");
+        }
         for (int k = 0; k < ps.Count; k++)
         {
             var a = args.FirstOrDefault(x => Same(x.Name, ps[k].Name)) ?? (k < positional.Count ? positional[k] : null);
             if (a != null && a.Output) a.Value = scope[ps[k].Name].Value;
         }
         return ret;
+    }
+
+    static int _tables;
+
+    /// <summary>A table-valued parameter's temporary table, of its type's columns and with the rows sent.</summary>
+    string TableParameter(string name, string columns, List<object[]> rows)
+    {
+        string table = $"#{name.TrimStart('@')}_{Interlocked.Increment(ref _tables)}";
+        Plain(TSqlLexer.Lex($"CREATE TABLE {table} ({columns})"), NewScope());
+        foreach (var row in rows ?? new List<object[]>())
+        {
+            using var cmd = _s.Connection.CreateCommand();
+            cmd.CommandText = $"INSERT INTO temp.\"{table}\" VALUES ({string.Join(", ", row.Select((_, k) => "@c" + k))})";
+            for (int k = 0; k < row.Length; k++) cmd.Parameters.AddWithValue("@c" + k, SqlValues.ToSqlite(row[k]));
+            cmd.ExecuteNonQuery();
+        }
+        return table;
     }
 
     static bool Same(string a, string b) =>
@@ -346,6 +374,15 @@ sealed class Executor
         if (first.Is("ROLLBACK")) { _s.Rollback(_sink); return; }
         if (first.Is("CREATE") && second.Is("DATABASE")) { _s.CreateDatabase(t[2].Text); return; }
         if (first.Is("DROP") && second.Is("DATABASE")) { _s.DropDatabase(t[2].Text); return; }
+        if (first.Is("CREATE") && second.Is("TYPE"))
+        {
+            // CREATE TYPE [dbo.]name AS TABLE (columns): kept by name for the procedures' table-valued parameters
+            int a = t.FindIndex(x => x.Is("AS"));
+            if (a < 3 || a + 2 >= t.Count || !t[a + 1].Is("TABLE") || !t[a + 2].IsOp("("))
+                throw new TSqlError(50000, "The SQL Server stand-in takes CREATE TYPE only as a table type.");
+            _s.SaveType(t[a - 1].Text, Tok.Join(t.GetRange(a + 3, SqliteRewriter.Match(t, a + 2) - a - 3)));
+            return;
+        }
         if (first.Is("DROP") && (second.Is("PROCEDURE") || second.Is("PROC")))
         {
             bool ifExists = t.Count > 3 && t[2].Is("IF") && t[3].Is("EXISTS");
@@ -419,6 +456,7 @@ sealed class Executor
     SqliteCommand Command(List<Tok> toks, Dictionary<string, Variable> vars)
     {
         var rw = new SqliteRewriter(_s, name => vars.TryGetValue(name, out var v) && IsText(v.Type));
+        toks = toks.Select(x => x.K == TK.Var && vars.TryGetValue(x.Text, out var v) && v.Table != null ? new Tok(TK.Word, v.Table, x.Space) : x).ToList();
         var cmd = _s.Connection.CreateCommand();
         cmd.CommandText = rw.Rewrite(toks);
         foreach (var name in toks.Where(x => x.K == TK.Var && !x.Text.StartsWith("@@")).Select(x => x.Text).Distinct(StringComparer.OrdinalIgnoreCase))

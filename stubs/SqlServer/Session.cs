@@ -1,7 +1,7 @@
 // Stand-in for SQL Server: one client connection's database state. The current database is a
 // SQLite file in the data folder (one file per database name); the other databases are ATTACHed
-// under their names, so that [Pass].[dbo].[t] reaches Pass's file. Stored procedures are kept in a
-// table of their database. Transactions are SQLite's.
+// under their names, so that [Pass].[dbo].[t] reaches Pass's file. Stored procedures and table types are kept in
+// tables of their database. Transactions are SQLite's.
 using Microsoft.Data.Sqlite;
 
 namespace SqlServerStandIn;
@@ -45,6 +45,7 @@ sealed class Session : IDisposable
 {
     public const string ProcTable = "__procedures";
     public const string FuncTable = "__functions";
+    public const string TypeTable = "__types";
     readonly Options _opt;
     SqliteConnection _conn;
     readonly HashSet<string> _attached = new(StringComparer.OrdinalIgnoreCase);
@@ -92,6 +93,7 @@ sealed class Session : IDisposable
         _conn.Open();
         SqlValues.Register(_conn, this);
         NonQuery($"CREATE TABLE IF NOT EXISTS main.{FuncTable} (name TEXT PRIMARY KEY COLLATE NOCASE, params TEXT, returns TEXT, body TEXT)");
+        NonQuery($"CREATE TABLE IF NOT EXISTS main.{TypeTable} (name TEXT PRIMARY KEY COLLATE NOCASE, columns TEXT)");
         RegisterFunctions();
         Database = Path.GetFileNameWithoutExtension(FileOf(_opt, database));
         foreach (var f in Directory.GetFiles(_opt.DataDir, "*.db"))
@@ -102,7 +104,7 @@ sealed class Session : IDisposable
         NonQuery($@"CREATE TEMP VIEW sysobjects AS
   SELECT rowid AS id, name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS xtype,
          CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS type, 1 AS uid
-  FROM main.sqlite_master WHERE name NOT LIKE 'sqlite_%' AND name <> '{ProcTable}' AND name <> '{FuncTable}' AND type IN ('table','view','trigger')
+  FROM main.sqlite_master WHERE name NOT LIKE 'sqlite_%' AND name <> '{ProcTable}' AND name <> '{FuncTable}' AND name <> '{TypeTable}' AND type IN ('table','view','trigger')
   UNION ALL SELECT -rowid, name, 'P', 'P', 1 FROM main.{ProcTable}
   UNION ALL SELECT -500000 - rowid, name, 'FN', 'FN', 1 FROM main.{FuncTable}
   UNION ALL SELECT -1000000 - rowid, name, 'U', 'U', 1 FROM temp.sqlite_master WHERE type = 'table';
@@ -308,6 +310,28 @@ CREATE TEMP VIEW information_schema_views AS
         public void DatabaseChanged(string oldDb, string newDb) { }
         public void Transaction(byte envType) { }
         public int ProcDepth { get; set; }
+    }
+
+    // ---- table types (CREATE TYPE ... AS TABLE): their column definitions by name ----
+
+    /// <summary>The table type of this name ([schema.]name), or null when there is none.</summary>
+    public (long Id, string Columns)? TableType(string name)
+    {
+        using var cmd = _conn.CreateCommand();
+        cmd.CommandText = $"SELECT rowid, columns FROM main.{TypeTable} WHERE name = @n";
+        cmd.Parameters.AddWithValue("@n", name.Split('.')[^1].Trim('[', ']', '"'));
+        using var r = cmd.ExecuteReader();
+        return r.Read() ? (r.GetInt64(0), r.GetString(1)) : null;
+    }
+
+    public void SaveType(string name, string columns)
+    {
+        if (TableType(name) != null) throw new TSqlError(219, $"The type '{name}' already exists, or you do not have permission to create it.");
+        using var cmd = _conn.CreateCommand();
+        cmd.CommandText = $"INSERT INTO main.{TypeTable} (name, columns) VALUES (@n, @c)";
+        cmd.Parameters.AddWithValue("@n", name);
+        cmd.Parameters.AddWithValue("@c", columns);
+        cmd.ExecuteNonQuery();
     }
 
     public void DropProcedure(string name)

@@ -252,5 +252,6 @@ static class SqlValues
         c.CreateFunction("error_message", () => session.LastError?.Message);
         c.CreateFunction("error_number", () => (long?)session.LastError?.Number);
         c.CreateFunction("db_name", () => session.Database);
+        c.CreateFunction("type_id", (object v) => Text1(v, s => (object)session.TableType(s)?.Id ?? DBNull.Value));
     }
 }

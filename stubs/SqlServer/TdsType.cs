@@ -12,7 +12,7 @@ sealed class TdsType
     public const byte INTN = 0x26, BITN = 0x68, FLTN = 0x6D, MONEYN = 0x6E, DATETIMN = 0x6F,
         DECIMALN = 0x6A, NUMERICN = 0x6C, GUID = 0x24, DATEN = 0x28, TIMEN = 0x29, DATETIME2N = 0x2A,
         DATETIMEOFFSETN = 0x2B, BIGVARBINARY = 0xA5, BIGVARCHAR = 0xA7, BIGBINARY = 0xAD, BIGCHAR = 0xAF,
-        NVARCHAR = 0xE7, NCHAR = 0xEF, TEXT = 0x23, IMAGE = 0x22, NTEXT = 0x63;
+        NVARCHAR = 0xE7, NCHAR = 0xEF, TEXT = 0x23, IMAGE = 0x22, NTEXT = 0x63, TVP = 0xF3;
 
     /// <summary>SQL_Latin1_General_CP1_CI_AS, the server's default collation.</summary>
     public static readonly byte[] DefaultCollation = { 0x09, 0x04, 0xD0, 0x00, 0x34 };
@@ -55,6 +55,8 @@ sealed class TdsType
                 t.MaxLen = r.Int(); t.Collation = r.Bytes(5); break;
             case IMAGE:
                 t.MaxLen = r.Int(); break;
+            case TVP:   // database, schema and name of the table type (the procedure's declaration names it)
+                r.BVarChar(); r.BVarChar(); r.BVarChar(); break;
             default:
                 throw new NotSupportedException($"TDS type 0x{t.Code:X2} is not supported by the stand-in.");
         }
@@ -156,6 +158,26 @@ sealed class TdsType
             {
                 int n = r.Int();
                 return n == -1 ? null : Decode(r.Bytes(n));
+            }
+            case TVP:
+            {
+                // a table-valued parameter's rows: its columns' metadata (or the null token), optional ordering
+                // tokens up to an end token, then each row's values (none for a column sent as default) up to another
+                int n = r.UShort();
+                var cols = new List<(TdsType Type, bool Default)>();
+                for (int i = 0; n != 0xFFFF && i < n; i++)
+                {
+                    r.Int();
+                    bool isDefault = (r.UShort() & 0x0200) != 0;
+                    cols.Add((Read(r), isDefault));
+                    r.BVarChar();
+                }
+                for (byte token; (token = r.Byte()) != 0;)
+                    for (int k = r.UShort(); k > 0; k--) { r.UShort(); if (token == 0x10) r.Byte(); }
+                var rows = new List<object[]>();
+                while (r.Byte() == 0x01)
+                    rows.Add(cols.Select(c => c.Default ? null : c.Type.ReadValue(r)).ToArray());
+                return n == 0xFFFF ? null : rows;
             }
         }
         throw new NotSupportedException($"TDS type 0x{Code:X2}");
