@@ -533,7 +533,7 @@ namespace AuditaNET.Forms
             try
             {
                 var consulta = new StringBuilder();
-                consulta.AppendLine("IF TYPE_ID(N'tOrigen') IS NULL BEGIN");
+                consulta.AppendLine("IF TYPE_ID(N'TablaConValores') IS NULL BEGIN");
                 consulta.AppendLine("CREATE TYPE dbo.TablaConValores as table (");
                 consulta.AppendLine("Origen varchar(50) )");
                 consulta.AppendLine("END");

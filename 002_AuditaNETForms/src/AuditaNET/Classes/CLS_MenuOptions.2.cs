@@ -97,7 +97,7 @@ namespace AuditaNET.Classes
                     }
                     break;
                 case "ANAI":
-                    performForm(new AuditaNET.Forms.xANR110014());
+                    performForm(new AuditaNET.Forms.xANR110014New());
                     break;
                 case "ANAI2":
                     VerifySelectProject(m_ParameterList);
