@@ -72,8 +72,9 @@ namespace SATProcessCore.BusinessLayer
                     fields.Add(new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields { Coord_X = 5, Coord_Y = 5 + 20 * fields.Count, Description = name, FieldName = name, FieldType = type, Length = length, Width = 300, SectionType = 'E', TabIndex = fields.Count + 1 });
             }
             AddFields(texts, "TEXTO", 4000);
-            AddFields(flags, "SINO", 1);
-            AddFields(numbers, "NUMERO", 10);
+            // as the data class reads them: a flag through Convert.ToBoolean (a number), a number through int.Parse of its text
+            AddFields(flags, "NUMERO", 10);
+            AddFields(numbers, "TEXTO", 10);
             AddFields(new[] { "ContrasenaSAT" }, "CLAVE", 250);
             var book = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo { Name = CLS_GeneralConfig_DAL.BookName, Description = "Configuración general de AuditaNET.", HeaderTableName = CLS_GeneralConfig_DAL.BookName, ActualFolio = 1, InitialFolio = 1, Status = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo.eStatus.Active };
             var template = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template { Description = CLS_GeneralConfig_DAL.BookName, Version = "1.0.0.0", Fields = fields };
