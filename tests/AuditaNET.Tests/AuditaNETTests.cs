@@ -101,7 +101,7 @@ namespace AuditaNET.Tests
         }
 
         /// <summary>Runs the test's job on a thread of its own and fails it when it has not ended within the time given (a window left waiting under Mono).</summary>
-        private static void Within(int seconds, Action job)
+        internal static void Within(int seconds, Action job)
         {
             Exception failure = null;
             var worker = new System.Threading.Thread(() => { try { job(); } catch (Exception ex) { failure = ex; } }) { IsBackground = true };
