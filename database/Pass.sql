@@ -84,6 +84,10 @@ CREATE TABLE tb_position_rights (
 )
 GO
 
+-- CLS_PERMISOS reads the position's rights under this name, and writes them into tb_position_rights.
+CREATE VIEW [tb_rightsId_position_rights] AS SELECT * FROM tb_position_rights
+GO
+
 -- The systems whose rights the programs check (CoreFoundation's ABCP CLS_System: code, description,
 -- working folder).
 CREATE TABLE SISTEMA (

@@ -184,7 +184,7 @@ Namespace Classes
         'Permisos propios del usuario
         GetPermisosTable("SELECT * FROM tb_user_rights WHERE SISTEMAID =" & nIDSIST.ToString & " AND id_user= " & nIDUSER.ToString & " ", nIDSIST, oPermisos)
         'Traer los permisos del puesto
-        GetPermisosTable("SELECT * FROM tb_position_rights WHERE SISTEMAID =" & nIDSIST.ToString & " AND id_position= " & PositionId & " ", nIDSIST, oPermisos)
+        GetPermisosTable("SELECT * FROM tb_rightsId_position_rights WHERE SISTEMAID =" & nIDSIST.ToString & " AND id_position= " & PositionId & " ", nIDSIST, oPermisos)
         'Traer los permisos del grupo 
         Dim oGroups As List(Of Integer) = CLS_GROUP.GroupsIdsByUserId(nIDUSER)
         ' When no group list comes back, only user and position rights apply.
@@ -199,7 +199,7 @@ Namespace Classes
         Return GetPermisosTable("SELECT * FROM tb_user_rights WHERE SISTEMAID =" & nIDSIST.ToString & " AND id_user= " & nIDUSER.ToString & " ", nIDSIST)
     End Function
     Public Shared Function GetPermisosByPuestoAndSystem_(ByVal nIDSIST As Integer, ByVal nID_PUES As Integer) As CLS_PERMISOS
-        Return GetPermisosTable("SELECT * FROM tb_position_rights WHERE SISTEMAID =" & nIDSIST.ToString & " AND id_position= " & nID_PUES.ToString & " ", nIDSIST)
+        Return GetPermisosTable("SELECT * FROM tb_rightsId_position_rights WHERE SISTEMAID =" & nIDSIST.ToString & " AND id_position= " & nID_PUES.ToString & " ", nIDSIST)
     End Function
     Public Shared Function GetPermByGroupAndSystem_(ByVal nIDSIST As Integer, ByVal GroupId As Integer) As CLS_PERMISOS
         Return GetPermisosTable("SELECT * FROM tb_groupsrights WHERE SISTEMAID =" & nIDSIST.ToString & " AND id_group= " & GroupId.ToString & " ", nIDSIST)
