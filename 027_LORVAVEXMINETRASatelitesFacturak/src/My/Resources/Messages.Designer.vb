@@ -1,6 +1,7 @@
 Namespace My
     ''' <summary>
-    ''' Messages the code reads; texts the first commit lacks are their own key names.
+    ''' Messages the code reads; the report names hold the names Guardata's options look their reports up by, the
+    ''' other texts, which the first commit lacks, are their own key names.
     ''' </summary>
     Friend NotInheritable Class Messages
         Private Shared resourceMan As Global.System.Resources.ResourceManager
