@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace Business
-Partial Public Class CLS_gMaestraBAL
+Partial Public Class CLS_PolizasBAL
 
 
 #Region "Métodos de Libros"

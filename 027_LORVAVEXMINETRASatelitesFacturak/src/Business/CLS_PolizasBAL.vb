@@ -12,7 +12,7 @@ Namespace Business
 ''' is created only when its grouping exists, and its report is created only when none with that
 ''' name is stored yet.
 ''' </summary>
-Public Class CLS_PolizasBAL
+Partial Public Class CLS_PolizasBAL
     ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
     Private Const cDateFrom As String = "cDateFrom"
     Private Const cDateto As String = "cDateto"
