@@ -27,7 +27,7 @@ Public Class GuardataProject
 
     ''' <summary>
     ''' Guardata's books as its installer makes them (its book step; its later steps stop at the report
-    ''' scripts, hidden strings), and gMaestra from Guardata.Core's structure, as AuditaNET's installer makes it.
+    ''' scripts, hidden strings).
     ''' </summary>
     Private Class GuardataBooks
         Inherits LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
@@ -35,9 +35,7 @@ Public Class GuardataProject
             Return LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Guardata.m_AssemblyName
         End Function
         Public Overrides Function GetDefaultBookStruct() As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure)
-            Dim Books = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Guardata().GetDefaultBookStruct()
-            Books.Add(New CLS_gMaestraBAL().GetBookStructure(GetAssemblyName()))
-            Return Books
+            Return New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_Guardata().GetDefaultBookStruct()
         End Function
     End Class
 

@@ -71,6 +71,24 @@ Public Class MenuOptionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub The_annual_summary_option_opens_its_chart_window()
+        Using Closer As New DialogCloser()
+            Run("GAK")
+            Assert.Equal({"AnnualSummaryForm"}, Closer.Windows)
+        End Using
+    End Sub
+
+    ''' <summary>The annual sales and purchases reports, found under the names the installer saved them by: each asks its questions.</summary>
+    <Fact>
+    Public Sub The_annual_sales_and_purchases_options_open_the_reports_the_installer_saved()
+        Using Closer As New DialogCloser()
+            Run("GBG")
+            Run("GBH")
+            Assert.Equal({"xEBR230013", "xEBR230013"}, Closer.Windows)
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
         LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing

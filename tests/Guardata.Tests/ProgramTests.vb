@@ -25,4 +25,17 @@ Public Class ProgramTests
         End Using
     End Sub
 
+    ''' <summary>The master book that Guardata's own code reads (gMaestra), made by its installer.</summary>
+    <Fact>
+    Public Sub CHKAUTO_makes_Guardatas_master_book()
+        Using StandIn As New SqlServerStandIn()
+            WriteConfig(StandIn, Program)
+            RunChkAuto(Program)
+            Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")), Count As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name = 'gMaestra'", Connection)
+                Connection.Open()
+                Assert.Equal(1, CInt(Count.ExecuteScalar()))
+            End Using
+        End Using
+    End Sub
+
 End Class
