@@ -32,12 +32,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     last = number;
             }
 
-            DataTable pending = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(string.Format("SELECT DISTINCT Descripcion FROM {0} WHERE COALESCE(noIdentificacion, '') = '' AND COALESCE(Descripcion, '') <> ''", concepts), connection);
+            var fields = new EntityObjects.CLS_gComprobanteDetalleSATFieldNames();
+            DataTable pending = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(string.Format("SELECT DISTINCT {1} FROM {0} WHERE COALESCE({2}, '') = '' AND COALESCE({1}, '') <> ''", concepts, fields.Descripcion, fields.NoIdentificacion), connection);
             foreach (DataRow row in pending.Rows)
             {
-                string description = row["Descripcion"].ToString();
+                string description = row[fields.Descripcion].ToString();
                 string key = AutomaticKeyPrefix + (++last).ToString("000000");
-                PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(string.Format("UPDATE {0} SET noIdentificacion = @Clave WHERE COALESCE(noIdentificacion, '') = '' AND Descripcion = @Descripcion", concepts),
+                PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(string.Format("UPDATE {0} SET {2} = @Clave WHERE COALESCE({2}, '') = '' AND {1} = @Descripcion", concepts, fields.Descripcion, fields.NoIdentificacion),
                     new Hashtable { { "@Clave", key }, { "@Descripcion", description } }, connection, 900);
                 List<CLS_FieldValues> values = new List<CLS_FieldValues>
                 {
