@@ -48,6 +48,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         {
             CLS_BookStructure structure = base.GetBookStructure(AssemblyName);
             structure.Book.Name = m_gMaestraSATDAL.BookName;
+            // the header table under the book's name, as the library's SQL reads it (FROM gMaestraSAT)
+            structure.Book.HeaderTableName = m_gMaestraSATDAL.BookName;
             structure.Template.Description = m_gMaestraSATDAL.BookName;
             return structure;
         }
