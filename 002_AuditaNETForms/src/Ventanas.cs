@@ -141,13 +141,63 @@ namespace AuditaNET.Forms
     {
     }
 
-    /// <summary>Metadata against downloaded CFDI (ANDJ, ANRK), also for one user request's dates.</summary>
+    /// <summary>
+    /// Metadata against downloaded CFDI (ANDJ, ANRK), also for one user request's dates: the SAT's metadata counted day
+    /// by day beside the CFDI downloaded (CLS_MetadatosSAT_BAL.GetListDiariobyFechas), on the project's database when
+    /// its caller names a project. Without dates from its caller it shows the current month; a user request's dates
+    /// stay as given.
+    /// </summary>
     public class xANC510010 : eBookGeneralRibbonForm
     {
         public DateTime FechaInicial { get; set; }
         public DateTime FechaFinal { get; set; }
         public bool isSolicitudUsuario { get; set; }
         public int idProject { get; set; }
+
+        private readonly GridControl grid;
+
+        public xANC510010()
+        {
+            Text = "Análisis Metadatos vs Descargados";
+            DateEdit inicial = DialogLayout.AddField(this, "Fecha inicial", new DateEdit());
+            DateEdit final = DialogLayout.AddField(this, "Fecha final", new DateEdit());
+            SimpleButton consultar = new SimpleButton() { Text = "Consultar", Dock = DockStyle.Top };
+            Controls.Add(consultar);
+            consultar.BringToFront();
+            grid = DialogLayout.AddGrid(this);
+            grid.BringToFront();
+            consultar.Click += (s, e) =>
+            {
+                FechaInicial = inicial.DateTime;
+                FechaFinal = final.DateTime;
+                Consultar();
+            };
+            Load += (s, e) =>
+            {
+                if (FechaInicial == DateTime.MinValue)
+                    FechaInicial = new DateTime(DateTime.Today.Year, DateTime.Today.Month, 1);
+                if (FechaFinal == DateTime.MinValue)
+                    FechaFinal = DateTime.Today;
+                inicial.EditValue = FechaInicial;
+                final.EditValue = FechaFinal;
+                inicial.Enabled = final.Enabled = consultar.Enabled = !isSolicitudUsuario;
+                Consultar();
+            };
+        }
+
+        private void Consultar()
+        {
+            try
+            {
+                string connection = idProject > 0 ? SATProcessCore.BusinessLayer.SATWSProcess.CLS_Solicitud_BAL.getConneccion(idProject) : GLOBAL.CONFIG.SystemConnectionString;
+                grid.DataSource = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_MetadatosSAT_BAL(connection).GetListDiariobyFechas(FechaInicial, FechaFinal,
+                    connection, new LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundCallBack(), SATProcessCore.EntityObjects.Enums.Search.FindBy.Both);
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+            }
+        }
     }
 
     /// <summary>FenreVik (ANDZ).</summary>
@@ -446,14 +496,12 @@ namespace AuditaNET.Forms.ERP
         }
     }
 
-    /// <summary>Import of the ERP's payments (ANRD), run without showing the window.</summary>
-    public class xERP210010 : eBookGeneralRibbonForm
+    /// <summary>
+    /// Import of the ERP's payments (ANRD), run without showing the window: the program's CLS_ImportarPagosERP, whose
+    /// loadimport, Multiempresa and IsAutomatic are the members its caller uses, under the name its caller gives it.
+    /// </summary>
+    internal class xERP210010 : AuditaNET.Classes.CLS_ImportarPagosERP
     {
-        public bool Multiempresa { get; set; }
-
-        public void loadimport()
-        {
-        }
     }
 
     /// <summary>ANFK.</summary>
