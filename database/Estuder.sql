@@ -112,7 +112,7 @@ GO
 
 -- The client configuration (CoreFoundation CLS_CONFIG99, CLS_ClientConfiguration): one general row
 -- (UserName empty) and optionally one per user; the main window reads its culture and theme.
-CREATE TABLE [CONFIG99] (
+CREATE TABLE [dbCONFIG99] (
     [Id] INT IDENTITY(1,1) PRIMARY KEY,
     [Nombre] NVARCHAR(MAX) NULL,
     [Direccion] NVARCHAR(MAX) NULL,
@@ -148,7 +148,7 @@ CREATE TABLE [CONFIG99] (
 GO
 
 -- The general row, empty until the client configuration is filled in.
-INSERT INTO [CONFIG99] ([UserName]) VALUES (N'')
+INSERT INTO [dbCONFIG99] ([UserName]) VALUES (N'')
 GO
 
 -- The installed Estuder version (CoreFoundation Estuder CLS_ProductInfo, one row), which the last step

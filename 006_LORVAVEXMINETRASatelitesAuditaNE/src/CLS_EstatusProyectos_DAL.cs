@@ -48,7 +48,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             string cs = Database(EbookDB);
             var company = new CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL { ConnectionString = cs }.GetCompaniaInfo();
             string estuder = Database(EstuderBD);
-            object smtp = SqlHelper.TableExists("CONFIG99", estuder) ? SqlHelper.ExecuteScalar("SELECT MAX([SmtpServer]) FROM [CONFIG99]", estuder) : null;
+            object smtp = SqlHelper.TableExists("dbCONFIG99", estuder) ? SqlHelper.ExecuteScalar("SELECT MAX([SmtpServer]) FROM [dbCONFIG99]", estuder) : null;
             string fiel = Latest(cs, "Aud_FielTemporal", "ValidoHasta");
 
             DataTable dt = new DataTable("Estatus");

@@ -50,7 +50,7 @@ Public Class ProgramTests
             Dim Company As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(Books.DefaultBooks.CLS_CompaniaBAL.BookName)
             LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), StandIn.ConnectionString("System"))
             ' The mail server and the administrator the report goes to, in the client configuration.
-            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE CONFIG99 SET SmtpServer = '127.0.0.1', SmtpPort = 25, SmtpLogin = 'facturas@example.com', SmtpPass = 'x', AdministratorEmail = 'admin@example.com'", StandIn.ConnectionString("Estuder"))
+            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE dbCONFIG99 SET SmtpServer = '127.0.0.1', SmtpPort = 25, SmtpLogin = 'facturas@example.com', SmtpPass = 'x', AdministratorEmail = 'admin@example.com'", StandIn.ConnectionString("Estuder"))
             ' OPC133: the pending invoices are looked for to send by mail; the run ends in the log.
             Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" admin admin OPC133", Program)) With {.UseShellExecute = False, .WorkingDirectory = WorkFolder}
             Using Run As Process = Process.Start(Start)

@@ -3,11 +3,11 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
 
 Namespace Estuder.DataLayer
     ''' <summary>
-    ''' The client configuration of the Estuder database (table CONFIG99): one general row, whose
+    ''' The client configuration of the Estuder database (table dbCONFIG99): one general row, whose
     ''' UserName is empty, and optionally one row per user.
     ''' </summary>
     Public Class CLS_CONFIG99
-        Public Const TableName As String = "CONFIG99"
+        Public Const TableName As String = "dbCONFIG99"
 
         Public Property ConnectionString As String = PROCNASA.GLOBAL.CONFIG?.EstuderConnectionString
 
