@@ -364,6 +364,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_MunicipioBAL municipio = new CLS_MunicipioBAL();
             lstBookstruct.Add(municipio.GetBookStructure(m_AssemblyName));
 
+            // Paper's books (ChkPaper's list), made here before fillDefaultDataSource adds Paper's settings row.
+            lstBookstruct.AddRange(new Paper.ChkPaper().GetDefaultBookStruct());
+
             return lstBookstruct;
         }
 

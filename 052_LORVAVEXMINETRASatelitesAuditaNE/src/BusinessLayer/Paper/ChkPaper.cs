@@ -7,7 +7,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Paper
     /// <summary>
     /// The table check of the Paper client (AuditaNET's option CANBL), written from its caller: like ChkAuditaNET it
     /// creates or updates the books of its list under AuditaNET's assembly (the Paper settings and the Paper
-    /// suppliers, which ChkAuditaNET leaves out), reporting on ProgressTable, and then adds the settings' first row.
+    /// suppliers, which ChkAuditaNET's book pass also makes), reporting on ProgressTable, and then adds the settings' first row.
     /// </summary>
     public class ChkPaper : CLS_AssemblyStructure
     {
