@@ -1,4 +1,4 @@
-Imports System.Data.SqlClient
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports System.IO
 Imports System.Xml.Serialization
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
@@ -19,30 +19,21 @@ Namespace eBook.BusinessLayer.InternalBooks
 
         ''' <summary>The subset stored under this code, or Nothing.</summary>
         Public Function GetSubSetConfiguration(ByVal Code As String) As CLS_SubsetInfo
-            Using conn As New SqlConnection(ConnectionString), cmd As New SqlCommand("SELECT Id, Config FROM SubSets WHERE Code = @Code", conn)
-                cmd.Parameters.AddWithValue("@Code", If(Code, String.Empty))
-                conn.Open()
-                Using reader As SqlDataReader = cmd.ExecuteReader()
-                    If Not reader.Read() Then Return Nothing
-                    Dim info As CLS_SubsetInfo
-                    Using text As New StringReader(reader.GetString(1))
-                        info = CType(New XmlSerializer(GetType(CLS_SubsetInfo)).Deserialize(text), CLS_SubsetInfo)
-                    End Using
-                    info.Id = reader.GetInt32(0)
-                    Return info
-                End Using
+            Dim Rows As DataTable = GetTable(ConnectionString, "SELECT Id, Config FROM SubSets WHERE Code = @p0", If(Code, String.Empty))
+            If Rows.Rows.Count = 0 Then Return Nothing
+            Dim info As CLS_SubsetInfo
+            Using text As New StringReader(CStr(Rows.Rows(0)("Config")))
+                info = CType(New XmlSerializer(GetType(CLS_SubsetInfo)).Deserialize(text), CLS_SubsetInfo)
             End Using
+            info.Id = Convert.ToInt32(Rows.Rows(0)("Id"))
+            Return info
         End Function
 
         ''' <summary>The subset of this Id, or Nothing.</summary>
         Public Function GetSubSetConfiguration(ByVal Id As Integer) As CLS_SubsetInfo
-            Using conn As New SqlConnection(ConnectionString), cmd As New SqlCommand("SELECT Code FROM SubSets WHERE Id = @Id", conn)
-                cmd.Parameters.AddWithValue("@Id", Id)
-                conn.Open()
-                Dim code As Object = cmd.ExecuteScalar()
-                If code Is Nothing OrElse IsDBNull(code) Then Return Nothing
-                Return GetSubSetConfiguration(CStr(code))
-            End Using
+            Dim code As Object = GetValue(ConnectionString, "SELECT Code FROM SubSets WHERE Id = @p0", Id)
+            If code Is Nothing Then Return Nothing
+            Return GetSubSetConfiguration(CStr(code))
         End Function
 
         ''' <summary>The processes the subset of this Id can start (none when there is no such subset).</summary>
@@ -51,28 +42,18 @@ Namespace eBook.BusinessLayer.InternalBooks
             Return If(info Is Nothing OrElse info.Processes Is Nothing, New List(Of CLS_SubsetProcessInfo), info.Processes)
         End Function
 
-        ''' <summary>Stores the subset under its code (new or replaced) and returns its id.</summary>
+        ''' <summary>
+        ''' Stores the subset under its code (new or replaced) and returns its id; inside an installer's
+        ''' transaction (SqlHelper.CHKConnections) it writes on that transaction, as the engine's other data classes do.
+        ''' </summary>
         Public Function Save(ByVal Info As CLS_SubsetInfo) As Integer
             Dim config As New StringWriter()
             Call New XmlSerializer(GetType(CLS_SubsetInfo)).Serialize(config, Info)
-            Using conn As New SqlConnection(ConnectionString)
-                conn.Open()
-                Using update As New SqlCommand("UPDATE SubSets SET Config = @Config WHERE Code = @Code", conn)
-                    update.Parameters.AddWithValue("@Config", config.ToString())
-                    update.Parameters.AddWithValue("@Code", If(Info.Code, String.Empty))
-                    If update.ExecuteNonQuery() = 0 Then
-                        Using insert As New SqlCommand("INSERT INTO SubSets (Code, Config) VALUES (@Code, @Config)", conn)
-                            insert.Parameters.AddWithValue("@Config", config.ToString())
-                            insert.Parameters.AddWithValue("@Code", If(Info.Code, String.Empty))
-                            insert.ExecuteNonQuery()
-                        End Using
-                    End If
-                End Using
-                Using id As New SqlCommand("SELECT Id FROM SubSets WHERE Code = @Code", conn)
-                    id.Parameters.AddWithValue("@Code", If(Info.Code, String.Empty))
-                    Return Convert.ToInt32(id.ExecuteScalar())
-                End Using
-            End Using
+            Dim code As String = If(Info.Code, String.Empty)
+            If Execute(ConnectionString, "UPDATE SubSets SET Config = @p0 WHERE Code = @p1", config.ToString(), code) = 0 Then
+                Execute(ConnectionString, "INSERT INTO SubSets (Code, Config) VALUES (@p1, @p0)", config.ToString(), code)
+            End If
+            Return Convert.ToInt32(GetValue(ConnectionString, "SELECT Id FROM SubSets WHERE Code = @p0", code))
         End Function
 
     End Class
