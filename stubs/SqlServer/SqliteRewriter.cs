@@ -399,6 +399,16 @@ sealed class SqliteRewriter
                     i = close;
                     continue;
                 }
+                case "OBJECT_DEFINITION":
+                {
+                    // the text of the object of that id (sysobjects' ids): a procedure's or function's body as kept, a view's or trigger's SQL
+                    o.AddRange(TSqlLexer.Lex($"(SELECT CAST(d AS TEXT) FROM (SELECT -rowid AS id, body AS d FROM main.{Session.ProcTable} UNION ALL SELECT -500000 - rowid, body FROM main.{Session.FuncTable} " +
+                        "UNION ALL SELECT rowid, sql FROM main.sqlite_master WHERE type IN ('view', 'trigger')) WHERE id = "));
+                    o.AddRange(Functions(t.GetRange(i + 2, close - i - 2)));
+                    o.Add(new Tok(TK.Op, ")", false));
+                    i = close;
+                    continue;
+                }
             }
             if (DateParts.Contains(fn) && i + 2 < t.Count && t[i + 2].K == TK.Word)
             {
