@@ -167,6 +167,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
             };
             Fields.Add(Field);
 
+            // The tolerances and dates that CLS_ConfigERP_DAL writes and reads in the header and the payments'
+            // reconciliation reads (DiferenciaCantidades).
+            Fields.Add(new CLS_Template_Fields() { SectionType = 'E', FieldType = "NUMERO", FieldName = "DiferenciaCantidades", Description = "Diferencia en Cantidades", Coord_X = 5, Coord_Y = 131, Width = 112, TabIndex = 24 });
+            Fields.Add(new CLS_Template_Fields() { SectionType = 'E', FieldType = "FECHA", FieldName = "FechaEntradaVigor", Description = "Fecha de Entrada en Vigor", Coord_X = 5, Coord_Y = 152, Width = 112, TabIndex = 28 });
+            Fields.Add(new CLS_Template_Fields() { SectionType = 'E', FieldType = "NUMERO", FieldName = "ToleranciaEntregaPendiente", Description = "Tolerancia de Entrega Pendiente", Coord_X = 5, Coord_Y = 173, Width = 112, TabIndex = 32 });
+            Fields.Add(new CLS_Template_Fields() { SectionType = 'E', FieldType = "FECHA", FieldName = "FechaInicioValidacion", Description = "Fecha de Inicio de Validación", Coord_X = 5, Coord_Y = 194, Width = 112, TabIndex = 36 });
+
             return Fields;
         }
 
