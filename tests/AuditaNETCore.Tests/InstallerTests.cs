@@ -2,7 +2,6 @@ using NorlaTix.Tests;
 using System;
 using System.IO;
 using LORVAVEX.EVRERA;
-using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.DataAccess;
 using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer;
 using Xunit;
@@ -10,56 +9,62 @@ using Xunit;
 namespace AuditaNETCore.Tests
 {
     /// <summary>
-    /// The installer ChkAuditaNET run twice on a project the SQL Server stand-in holds: it makes the program's books
-    /// the first time and finds them the second, with no duplicate and no error.
+    /// AuditaNET's installers on a project that the project check has brought up to date on the SQL Server stand-in:
+    /// ChkAuditaNET (the ribbon's ANAE AUTOSTART) and SATProcessCore's CHKAuditaNET (CHK_SATPROCESS_PROJECTS), each in
+    /// the one transaction it opens over the project's databases.
     /// </summary>
     public class InstallerTests : IDisposable
     {
         private readonly SqlServerStandIn standIn = new SqlServerStandIn();
+        private readonly string cs;
 
         public InstallerTests()
         {
-            var config = new CLS_Config99("Lorvavex", Path.GetTempPath());
-            config.SystemConnectionString = standIn.ConnectionString("System");
-            config.EstuderConnectionString = standIn.ConnectionString("Estuder");
-            config.PassConnectionString = standIn.ConnectionString("Pass");
-            GLOBAL.CONFIG = config;
+            string address = "127.0.0.1," + standIn.Port;
+            var project = new LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo { Id = 1, ProjectKey = "1", ConfigurationName = "Demo", EbookServer = address, EbookDatabase = "System", EbookUser = "sa", EbookPassword = "StandIn#1", PasswordServer = address, PasswordDatabase = "Pass", PasswordUser = "sa", PasswordPassword = "StandIn#1", EstuderServer = address, EstuderDatabase = "Estuder", EstuderUser = "sa", EstuderPassword = "StandIn#1" };
+            Assert.True(new LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project().VerifyProjectDatabases(project));
             GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin");
+            cs = standIn.ConnectionString("System");
         }
 
         public void Dispose()
         {
             SqlHelper.CHKConnections = null;
             GLOBAL.CONFIG = null;
+            GLOBAL.gUsuario = null;
             standIn.Dispose();
         }
 
+        private int Count(string sql) => Convert.ToInt32(SqlHelper.ExecuteScalar(sql, cs));
+
         [Fact]
-        public void TheInstallerMakesItsBooksOnce()
+        public void ChkAuditaNET_RunsUpToTheCatalogueOfTheMinetraDataServer_AndRollsBackWithoutIt()
         {
-            // The whole ExecuteAssemblyBookStructure stops at its first step here (RequiredColumns: the client
-            // configuration table dbCONFIG99 is in no schema of database/; with it, the run passes the book pass and
-            // stops in fillDefaultDataSource, as the book ConfPaper is in no list of books the installer makes), so this
-            // runs its book pass as the base class CLS_AssemblyStructure runs it: each book of GetDefaultBookStruct
-            // verified by CLS_Book.
-            string cs = standIn.ConnectionString("System");
-            var books = new ChkAuditaNET().GetDefaultBookStruct();
-            Assert.Equal(books.Count, MakeBooks(books));
-            Assert.Equal(1, Convert.ToInt32(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name = 'gMaestraSAT'", cs)));
-            Assert.Equal(0, MakeBooks(new ChkAuditaNET().GetDefaultBookStruct()));
-            Assert.Equal(1, Convert.ToInt32(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name = 'gMaestraSAT'", cs)));
+            // Every step before it (the client configuration's column, the books with Paper's, the first rows of the
+            // settings books) passes; the SAT's product-key catalogue is downloaded from the Minetra data server, which the
+            // first commit gives no address of, and read from the working folder, where it is missing.
+            File.Delete(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx"));
+            var ex = Assert.Throws<Exception>(() => new ChkAuditaNET().ExecuteAssemblyBookStructure());
+            Assert.StartsWith("ExecuteAssemblyBookStructure: Error al leer datos de fichero excel.", ex.Message);
+            Assert.Contains("claveprodserv.xlsx", ex.Message);
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name IN ('gMaestraSAT', 'ConfPaper', 'ConfigERP')"));
         }
 
-        private static int MakeBooks(System.Collections.Generic.List<LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure> books)
+        [Fact]
+        public void SatProcessInstaller_MakesItsBooksReportAndSubsetOnce()
         {
-            int created = 0;
-            foreach (var book in books)
+            // As CLS_Execute's CHK_SATPROCESS_PROJECTS runs it for each project of Permisos.cfg.
+            File.WriteAllText(Path.Combine(SATProcessCore.DataLayer.Permissions.CLS_ProjectPermissionFile_DAL.Directory, "Lorvavex.sys"), "");
+            Func<SATProcessCore.BusinessLayer.CHKAuditaNET> installer = () => new SATProcessCore.BusinessLayer.CHKAuditaNET
             {
-                bool made = false;
-                if (book != null) new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(book, ref made);
-                if (made) created++;
-            }
-            return created;
+                EBookConnectionString = cs, PasswordConnectionString = standIn.ConnectionString("Pass"), EstuderConnectionString = standIn.ConnectionString("Estuder"), ProjectID = 1
+            };
+
+            Assert.NotEqual(0, installer().ExecuteAssemblyBookStructure());
+            Assert.Equal(0, installer().ExecuteAssemblyBookStructure());
+            Assert.Equal(1, Count("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name = 'BitacoraCanceladosSAT'"));
+            Assert.Equal(1, Count("SELECT COUNT(*) FROM SubSets"));
+            Assert.Equal(1, Count("SELECT COUNT(*) FROM sysobjects WHERE name = 'SP_INSERTINTO_BITACORACANCELADOS'"));
         }
     }
 }
