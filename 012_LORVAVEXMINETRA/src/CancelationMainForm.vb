@@ -622,7 +622,7 @@ Public NotInheritable Class CancelationMainForm
                                                    .ProjectId = CInt(LORVAVEX.EVRERA.[GLOBAL].CONFIG.ProjectCode)
                                                })
 
-            Me.config = Me.config.LoadOrSaveFromFile("")
+            Me.config = Me.config.LoadOrSaveFromFile(String.Format("{0}\CancelaNET.xml", LORVAVEX.EVRERA.[GLOBAL].CONFIG.ProjectCode))
             If Me.config.ProjectsConfig.Count > 1 Then
                 Me.config.GeneralConfig.Attemps = 0
             End If

@@ -169,10 +169,10 @@ Partial Public Class CLS_CancelacionConfig_Info
         Dim streamWriter As StreamWriter = Nothing
 
         Try
-            ' The temporary folder is created on the first save, so StreamWriter does not fail for
-            ' a missing directory.
-            If Directory.Exists(Config.PhysicalPath_TemporalPath) = False Then
-                Directory.CreateDirectory(Config.PhysicalPath_TemporalPath)
+            ' The file's folder (the temporary folder, or the project's folder in it) is created on
+            ' the first save, so StreamWriter does not fail for a missing directory.
+            If Directory.Exists(Path.GetDirectoryName(Config.PhysicalPath_TemporalPath & fileName)) = False Then
+                Directory.CreateDirectory(Path.GetDirectoryName(Config.PhysicalPath_TemporalPath & fileName))
             End If
             Dim xml As String = Serialize(encoding)
             ' The path is the temporary folder followed directly by fileName, with no separator
