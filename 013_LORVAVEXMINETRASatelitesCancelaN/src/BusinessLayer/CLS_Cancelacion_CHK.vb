@@ -128,7 +128,8 @@ Namespace BusinessLayer
                 Dim ComprobantesACancelarBAL As New CLS_ComprobantesACancelar_BAL
                 ListBooks.Add(ComprobantesACancelarBAL.GetBookStructure("Cancelaciones"))
 
-                Dim company As New Facturak.CLS_CompaniaBAL
+                ' The company's book as the programs read it (registeredCode...), as ValidaNET's installer makes it.
+                Dim company As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL
                 ListBooks.Add(company.GetCompanyInfoBookStructure("Cancelaciones"))
                 'La segunda consulta nos ayuda a ligar las tablas Inventario MOVIMIENTO con el libro FacturasCancelacion
                 SqlHelper.ExecuteNonQuery(QRY_FacturasEmitidas_FK_Inventario_Movimiento, SystemConnectionString)
