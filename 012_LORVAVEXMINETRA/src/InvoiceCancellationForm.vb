@@ -148,4 +148,34 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
 #End Region
 
+#Region " Load "
+
+    ''' <summary>
+    ''' As the cancellation window loads: its settings, then the pending cancellations in the grid. The
+    ''' designer's filter and reload buttons and the grid's row events get their handlers here.
+    ''' </summary>
+    Private Sub HandleFormLoad(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        AddHandler BarButtonItem5.ItemClick, AddressOf ToggleFindPanel
+        AddHandler BarButtonItem3.ItemClick, AddressOf ReloadCancellations
+        AddHandler GridView1.RowStyle, AddressOf ApplyRowStyle
+        AddHandler GridView1.SelectionChanged, AddressOf UnselectOtherRows
+        Try
+            LoadCancelationConfig()
+            ReloadCancellations(Me, Nothing)
+        Catch ex As Exception
+            MessageBox.Show(String.Format("Error al cargar: {0}", ex.Message), "CancelaNET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        End Try
+    End Sub
+
+    ''' <summary>"Recargar": the pending cancellations of the window's kind, read again.</summary>
+    Private Sub ReloadCancellations(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs)
+        Try
+            GridControl1.DataSource = GetCancelationTable(False)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "CancelaNET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        End Try
+    End Sub
+
+#End Region
+
 End Class
