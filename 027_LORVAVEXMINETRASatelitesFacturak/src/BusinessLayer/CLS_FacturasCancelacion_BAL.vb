@@ -412,6 +412,17 @@ Public Class CLS_FacturasCancelacion_BAL
         tplFactura.Width = 112
         tplFactura.TabIndex = 64
         tplFacturasCollection.Add(tplFactura)
+
+        ' The columns the data class writes (CLS_FacturasCancelacion_DAL.GetFieldValues: each property
+        ' of the entity but Id and Details, its lines' in the detail) and the lines' key its listing
+        ' reads (GetCancelacionesDetails).
+        For Each Seccion In {(Entidad:=GetType(CLS_FacturasCancelacion_Info), Tipo:="E"c), (Entidad:=GetType(CLS_FacturasCancelacion_Info.DetailsInfo), Tipo:="D"c)}
+            For Each Campo In Seccion.Entidad.GetProperties().Where(Function(p) p.Name <> "Id" AndAlso p.Name <> "Details")
+                tplFacturasCollection.Add(New CLS_Template_Fields With {.SectionType = Seccion.Tipo, .FieldName = Campo.Name, .Description = Campo.Name, .Length = 250, .Coord_X = 5, .Width = 112,
+                    .FieldType = If(Campo.PropertyType Is GetType(Date), CLS_Template_Fields.eFieldType.DATETIME, If(Campo.PropertyType Is GetType(Integer) OrElse Campo.PropertyType Is GetType(Double), CLS_Template_Fields.DATA_ENTERO, CLS_Template_Fields.TYPE_String))})
+            Next
+        Next
+        tplFacturasCollection.Add(New CLS_Template_Fields With {.SectionType = "D"c, .FieldName = "ID_FACTURA_CANCELACION_DETALLE", .Description = "ID_FACTURA_CANCELACION_DETALLE", .FieldType = CLS_Template_Fields.DATA_ENTERO, .Coord_X = 5, .Width = 112})
         Return tplFacturasCollection
     End Function
 #End Region

@@ -848,14 +848,17 @@ Salir:
     ''' <summary>
     ''' The procedure that lists the book's cancellation requests as GetCancelacionesPendientes and
     ''' GetCancelaciones read them without it: those of a type (only the ones in process, status 6,
-    ''' when @INCLUIR_NO_ENVIADOS_A_CANCELACION is 1) pending for more than a day, or, when
-    ''' @LISTA_UUID holds quoted UUIDs separated by commas, those UUIDs.
+    ''' when @INCLUIR_NO_ENVIADOS_A_CANCELACION is 1) requested more than a day ago, or, when
+    ''' @LISTA_UUID holds quoted UUIDs separated by commas, those UUIDs. It reads the columns Insert
+    ''' writes (the entity's names: Tipo, EstatusCancelacion, FechaSolicitud, the document's number)
+    ''' and gives them also under the names this class and its callers read from its rows.
     ''' </summary>
     Private ReadOnly Property SQLCreacionSPWeb_FacturaCancelacionReceptorListar As String
         Get
             Return "CREATE PROCEDURE [conta$dbo].[WEB_FACTURA_CANCELACION_LISTAR] @ID_TIPO_CANCELACION INT, @INCLUIR_NO_ENVIADOS_A_CANCELACION INT, @LISTA_UUID NVARCHAR(MAX) AS " &
-                String.Format("SELECT * FROM {0} WHERE (@LISTA_UUID = '' AND ID_TIPO_CANCELACION = @ID_TIPO_CANCELACION AND (@INCLUIR_NO_ENVIADOS_A_CANCELACION = 0 OR ID_ESTATUS_CANCELACION = 6) ", HeaderTableName) &
-                "AND TIEMPO_PENDIENTE_RESPUESTA < DATEADD(minute, -1440, GETDATE())) OR (@LISTA_UUID <> '' AND @LISTA_UUID LIKE '%''' + UUID + '''%') ORDER BY ID_FACTURA_CANCELACION, TIEMPO_PENDIENTE_RESPUESTA"
+                "SELECT *, Num_Doc AS ID_FACTURA_CANCELACION, Tipo AS ID_TIPO_CANCELACION, EstatusCancelacion AS ID_ESTATUS_CANCELACION, FechaSolicitud AS TIEMPO_PENDIENTE_RESPUESTA " &
+                String.Format("FROM {0} WHERE (@LISTA_UUID = '' AND Tipo = @ID_TIPO_CANCELACION AND (@INCLUIR_NO_ENVIADOS_A_CANCELACION = 0 OR EstatusCancelacion = 6) ", HeaderTableName) &
+                "AND FechaSolicitud < DATEADD(minute, -1440, GETDATE())) OR (@LISTA_UUID <> '' AND @LISTA_UUID LIKE '%''' + UUID + '''%') ORDER BY Num_Doc, FechaSolicitud"
         End Get
     End Property
 
