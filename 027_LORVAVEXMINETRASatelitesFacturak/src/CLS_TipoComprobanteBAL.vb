@@ -431,6 +431,11 @@ Public Class CLS_TipoComprobanteBAL
             _Fld.ActualizaChecka = True
             _fields.Add(_Fld)
 
+            ' The series' folio columns that CLS_FoliosControlDAO.SetFoliosControl reads from this book.
+            For Each FolioField As String In {"Sierial", "Folio", "Estatus"}
+                _fields.Add(New CLS_Template_Fields With {.FieldName = FolioField, .Description = FolioField, .FieldType = CLS_Template_Fields.TYPE_String, .Length = 50, .Hide = True, .SectionType = "E"c, .Coord_Y = 160, .Width = 112})
+            Next
+
             Dim TemplCFD As New CoreFoundation.eBook.BusinessLayer.CLS_Template
             TemplCFD.Description = book.Name
             TemplCFD.Fields = _fields

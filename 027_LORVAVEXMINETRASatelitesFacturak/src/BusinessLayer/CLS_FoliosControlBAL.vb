@@ -30,14 +30,16 @@ Namespace BusinessLayer
 
         Public Const BookTemplateVersion As String = "1.0.0.0"
 
-        ''' <summary>The book CLS_FoliosControlDAO reads and writes, with a template of its fields.</summary>
+        ''' <summary>The book CLS_FoliosControlDAO reads and writes, with a template of its fields (the header's, which SetFoliosControl also reads).</summary>
         Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
             Return CoreFoundation.eBook.BusinessLayer.DefaultBooks.DefaultBookStructure.Build(AssemblyName, CLS_FoliosControlDAO.BookName, CLS_FoliosControlDAO.BookName, BookTemplateVersion, CLS_FoliosControlDAO.BookName, {
                 ("FolioControl", "FolioControl", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
                 ("FesCompra", "FesCompra", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
                 ("SerialKey", "SerialKey", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
                 ("Fecha", "Fecha", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.eFieldType.DATETIME, 20, False),
-                ("Cantidad", "Cantidad", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False)})
+                ("Cantidad", "Cantidad", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+                ("FoliosDescargados", "FoliosDescargados", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.eFieldType.Integer, 20, False),
+                ("IdFolio", "IdFolio", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.eFieldType.Integer, 20, False)})
         End Function
 
     Public Property ConnectionString As String

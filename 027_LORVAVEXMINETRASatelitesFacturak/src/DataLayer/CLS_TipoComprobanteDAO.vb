@@ -684,7 +684,8 @@ Public Class CLS_TipoComprobanteDAO
             Dim lBook As New CLS_TipoComprobanteInfo
             Dim lInfo As CLS_TipoComprobanteInfo = TipoComprobante
 
-            Dim lsql As New StringBuilder(" where ")
+            ' Each criterion below is appended as " and ...", after a condition that holds for every row.
+            Dim lsql As New StringBuilder(" where 1=1 ")
             If lInfo.CFDDirection <> lBook.CFDDirection Then
                 ' The direction is written as 0 for FacturasEmitidas and as 1 for any other
                 ' non-default direction.

@@ -90,9 +90,9 @@ Namespace eBOOK.DataLayer
             Return GetTable(Connection(ConnectionString), Sql)
         End Function
 
-        ''' <summary>The folio series key of a book as stored (encoded): the SerialKey of its latest header row, empty when there is none.</summary>
+        ''' <summary>The folio series key of a book as stored (encoded): the SerialKey of its latest folio line (the series' lines, where CLS_SerieDAO writes it), empty when there is none.</summary>
         Public Function GetFolioSerie(ByVal BookName As String, Optional ByVal ConnectionString As String = Nothing) As String
-            Dim Rows = GetTable(Connection(ConnectionString), String.Format("SELECT [SerialKey] FROM [{0}] ORDER BY [{1}] DESC", GetHeaderTableName(BookName, ConnectionString), DocumentNumberField))
+            Dim Rows = GetTable(Connection(ConnectionString), String.Format("SELECT [SerialKey] FROM [{0}] ORDER BY [{1}] DESC, [{2}] DESC", GetDetailTableName(BookName, ConnectionString), DocumentNumberField, LineNumberField))
             Return If(Rows.Rows.Count = 0 OrElse IsDBNull(Rows.Rows(0)(0)), String.Empty, CStr(Rows.Rows(0)(0)))
         End Function
 
