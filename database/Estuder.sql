@@ -181,15 +181,19 @@ GO
 -- The ribbon and the menu options as the programs list them (RibbonConfiguration.GetSimpleTable:
 -- Id, ParentId, Descripcion, CodigoPrograma and TipoItem of each ribbon entry, MNU_ID its Id) and
 -- the menu option a ribbon element points at, found by program and caption
--- (GetOptionMenu(Opcion, ProgramCode): FN_VisiblePantalla where FN_ProgramCode and FN_IdPantalla).
+-- (GetOptionMenu(Opcion, ProgramCode): FN_VisiblePantalla where FN_ProgramCode and FN_IdPantalla);
+-- each ribbon entry also under the names the satellites' installers read (CancelaNET's
+-- CLS_Cancelacion_CHK: PARENT_ID, CAPTION, PROGRAM_CODE, ITEM_TYPE, Option_Menu_Id the option it
+-- points at; Option_Menu_Assembly_Parameter, a page's name in an older ribbon, stands in no table).
 CREATE VIEW [PA_VISTA_PANTALLAS_AYUDA] AS
 SELECT [FN_Id] AS [Id], [FN_Id] AS [MNU_ID], [FN_Parent_Id] AS [ParentId], [FN_Name] AS [Descripcion], [FN_Code] AS [CodigoPrograma],
        [FN_ItemType] AS [TipoItem], CAST(NULL AS INT) AS [FN_VisiblePantalla], CAST(NULL AS NVARCHAR(MAX)) AS [FN_IdPantalla],
-       CAST(NULL AS NVARCHAR(MAX)) AS [FN_ProgramCode]
+       CAST(NULL AS NVARCHAR(MAX)) AS [FN_ProgramCode], [FN_Parent_Id] AS [PARENT_ID], [FN_Name] AS [CAPTION], [FN_Code] AS [PROGRAM_CODE],
+       [FN_ItemType] AS [ITEM_TYPE], [FN_ItemId] AS [Option_Menu_Id], CAST(NULL AS NVARCHAR(MAX)) AS [Option_Menu_Assembly_Parameter]
 FROM [RIBBON_CONFIG]
 UNION ALL
 SELECT CAST(NULL AS INT), CAST(NULL AS INT), CAST(NULL AS INT), CAST(NULL AS NVARCHAR(255)), CAST(NULL AS NVARCHAR(255)), CAST(NULL AS INT),
-       [Id], [Opcion00], [ProgramCode00]
+       [Id], [Opcion00], [ProgramCode00], NULL, NULL, NULL, NULL, NULL, NULL
 FROM [DBNIVMEN00]
 GO
 

@@ -15,7 +15,7 @@ Namespace Estuder.DataLayer
         Public Const FN_ICON As String = "FN_Icon"
 
         ''' <summary>The menu options (DBNIVMEN00): id first, name second, the name also under the other names callers filter on.</summary>
-        Private Const SqlQueryGetMenu As String = "select [Id], [Opcion00] as [Menu], [Opcion00] as [menu_opciones], [Opcion00] as [Caption] from [DBNIVMEN00] order by [Opcion00]"
+        Private Const SqlQueryGetMenu As String = "select [Id], [Opcion00] as [Menu], [Opcion00] as [menu_opciones], [Opcion00] as [Caption], [Opcion00] as [Option_Menu_Caption] from [DBNIVMEN00] order by [Opcion00]"
         ''' <summary>Head of InsertChild's statement; the values follow. Returns the new id.</summary>
         Private Const SQLQueryInsert As String = "insert into [RIBBON_CONFIG]([FN_Parent_Id], [FN_Name], [FN_ItemId], [FN_Order], [FN_ItemType], [FN_Code]) output inserted.[FN_Id] "
         Private Const SQLQueryUpdate As String = "update [RIBBON_CONFIG] set"
