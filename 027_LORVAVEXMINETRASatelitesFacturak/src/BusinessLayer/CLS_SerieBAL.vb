@@ -1059,6 +1059,13 @@ Public Class CLS_SerieBAL
             BookFields.Width = 400
             FieldColl.Add(BookFields)
 
+            ' The other columns CLS_SerieDAO.Insert writes, the series' and its folios' (lines), and the
+            ' lines' series that its reads filter on (IDSERIE).
+            For Each Campo In {("RFCEMISOR", CLS_TemplateInfo.SECTION_DATA), ("BOOKID", CLS_TemplateInfo.SECTION_DATA), ("ACTIVE", CLS_TemplateInfo.SECTION_DATA), ("TIMBRARFACTURA", CLS_TemplateInfo.SECTION_DATA),
+                               ("OMITIR_FACTURA", CLS_TemplateInfo.SECTION_DATA), ("LASTFOLIO", CLS_TemplateInfo.SECTION_DETAIL), ("XmlUrlFolios", CLS_TemplateInfo.SECTION_DETAIL), ("IDSERIE", CLS_TemplateInfo.SECTION_DETAIL)}
+                FieldColl.Add(New CLS_Template_Fields With {.FieldName = Campo.Item1, .Description = Campo.Item1, .FieldType = CLS_Template_Fields.eFieldType.STRING, .Length = 250, .SectionType = Campo.Item2, .Coord_X = 5, .Width = 112})
+            Next
+
             'Se crea la Plantilla
             Template = New CLS_Template
             Template.Description = BookInfo.Name

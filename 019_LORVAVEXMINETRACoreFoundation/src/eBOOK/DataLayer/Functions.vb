@@ -90,9 +90,13 @@ Namespace eBOOK.DataLayer
             Return GetTable(Connection(ConnectionString), Sql)
         End Function
 
-        ''' <summary>The folio series key of a book as stored (encoded): the SerialKey of its latest folio line (the series' lines, where CLS_SerieDAO writes it), empty when there is none.</summary>
+        ''' <summary>
+        ''' The folio series key of a book as stored (encoded): the SerialKey of the latest folio line (the
+        ''' series' lines, where CLS_SerieDAO writes it) of an active series, empty when there is none.
+        ''' </summary>
         Public Function GetFolioSerie(ByVal BookName As String, Optional ByVal ConnectionString As String = Nothing) As String
-            Dim Rows = GetTable(Connection(ConnectionString), String.Format("SELECT [SerialKey] FROM [{0}] ORDER BY [{1}] DESC, [{2}] DESC", GetDetailTableName(BookName, ConnectionString), DocumentNumberField, LineNumberField))
+            Dim Rows = GetTable(Connection(ConnectionString), String.Format("SELECT d.[SerialKey] FROM [{0}] d INNER JOIN [{1}] h ON h.[{2}] = d.[{2}] WHERE h.[ACTIVE] = 1 ORDER BY d.[{2}] DESC, d.[{3}] DESC",
+                                                                     GetDetailTableName(BookName, ConnectionString), GetHeaderTableName(BookName, ConnectionString), DocumentNumberField, LineNumberField))
             Return If(Rows.Rows.Count = 0 OrElse IsDBNull(Rows.Rows(0)(0)), String.Empty, CStr(Rows.Rows(0)(0)))
         End Function
 
