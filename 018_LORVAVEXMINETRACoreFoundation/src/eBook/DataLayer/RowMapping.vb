@@ -16,14 +16,15 @@ Namespace eBook.DataLayer
             Next
         End Sub
 
-        ''' <summary>A stored value as the property's type: flags are stored as 1/0, enumerations as their number.</summary>
+        ''' <summary>A stored value as the property's type: flags are stored as 1/0, enumerations as their number (in a number column, a decimal such as 1.000000).</summary>
         Private Function ToPropertyValue(ByVal Value As Object, ByVal Type As Type) As Object
-            Dim Text As String = Convert.ToString(Value).Trim
+            Dim Text As String = Convert.ToString(Value, Globalization.CultureInfo.InvariantCulture).Trim
+            Dim Number As Decimal
+            Dim IsNumber As Boolean = Decimal.TryParse(Text, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, Number)
             If Type Is GetType(Boolean) Then
-                Return Text = "1" OrElse String.Equals(Text, Boolean.TrueString, StringComparison.OrdinalIgnoreCase)
+                Return (IsNumber AndAlso Number = 1) OrElse String.Equals(Text, Boolean.TrueString, StringComparison.OrdinalIgnoreCase)
             ElseIf Type.IsEnum Then
-                Dim Number As Integer
-                If Integer.TryParse(Text, Number) Then Return [Enum].ToObject(Type, Number)
+                If IsNumber Then Return [Enum].ToObject(Type, CInt(Number))
                 Return [Enum].Parse(Type, Text, True)
             ElseIf Type Is GetType(String) Then
                 Return Text
