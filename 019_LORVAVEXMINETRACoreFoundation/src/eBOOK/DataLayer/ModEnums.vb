@@ -5,7 +5,9 @@ Namespace eBOOK.DataLayer
     Public Module ModEnums
     ''' <summary>
     ''' The kind of value a CLS_FieldValues carries into a book: text, number, date or yes/no. The
-    ''' callers name the same four kinds in many ways; every name is kept, as an alias of its kind.
+    ''' callers name the same four kinds in many ways; every name is kept, as an alias of its kind. The
+    ''' kinds are numbered as Facturak's FieldType numbers them (Texto 0, Fecha 1, Numero 2, SINO 4),
+    ''' which its data classes hand in where a kind is taken.
     ''' </summary>
     Public Enum FieldType
         ''' <summary>Kind 0: texts: the value is written as it comes; the names after it are the same kind under the names the callers use.</summary>
@@ -78,8 +80,8 @@ Namespace eBOOK.DataLayer
         TypeText = Text
         Var = Text
         varchar = Text
-        ''' <summary>Kind 1: numbers; the names after it are the same kind under the names the callers use.</summary>
-        Number = 1
+        ''' <summary>Kind 2: numbers; the names after it are the same kind under the names the callers use.</summary>
+        Number = 2
         Converted = Number
         TYPE_NUMERIC = Number
         LORVAVEX_Integer = Number
@@ -133,8 +135,8 @@ Namespace eBOOK.DataLayer
         typeInteger = Number
         TypeNumeric = Number
         TypeValue = Number
-        ''' <summary>Kind 2: dates and times; the names after it are the same kind under the names the callers use.</summary>
-        [Date] = 2
+        ''' <summary>Kind 1: dates and times; the names after it are the same kind under the names the callers use.</summary>
+        [Date] = 1
         Dte = [Date]
         LORVAVEX_DateTime = [Date]
         kType_Date = [Date]
@@ -165,8 +167,8 @@ Namespace eBOOK.DataLayer
         StringDate = [Date]
         TypeDate = [Date]
         TypeDateTime = [Date]
-        ''' <summary>Kind 3: yes/no values; the names after it are the same kind under the names the callers use.</summary>
-        [Boolean] = 3
+        ''' <summary>Kind 4: yes/no values; the names after it are the same kind under the names the callers use.</summary>
+        [Boolean] = 4
         Tres_Estados = [Boolean]
         _Boolean = [Boolean]
         bit = [Boolean]
