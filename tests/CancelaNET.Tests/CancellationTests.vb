@@ -2,9 +2,9 @@ Imports LORVAVEX.MINETRA.Satelites.CancelaNET.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.CancelaNET.EntityObjects
 
 ''' <summary>
-''' CancelaNET's library: a CFDI of a mass cancellation is stored with what the SAT and the PAC
-''' answered, or why they could not. (Its installer stops on a new project at the certificates' table,
-''' see README: the test makes the book as the installer makes each of its books.)
+''' CancelaNET's library: its installer makes its books on a checked project and keeps them; a CFDI
+''' of a mass cancellation is stored with what the SAT and the PAC answered, or why they could not
+''' (the test makes that book as the installer makes each of its books).
 ''' </summary>
 Public Class CancellationTests
 
@@ -17,6 +17,37 @@ Public Class CancellationTests
             .EstuderServer = Address, .EstuderDatabase = "Estuder", .EstuderUser = SqlServerStandIn.User, .EstuderPassword = SqlServerStandIn.Password}
         Assert.True(New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project().VerifyProjectDatabases(Project))
         LORVAVEX.EVRERA.GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin")
+    End Sub
+
+    ''' <summary>
+    ''' The installer on the checked project, as its option runs it. It asks the licence service (the
+    ''' stand-in, which refuses) for the project's downloaded folios, under the project's licence code.
+    ''' </summary>
+    Friend Shared Sub Install()
+        LORVAVEX.EVRERA.GLOBAL.CONFIG.LicenseCode = "1"
+        Call New CLS_Cancelacion_CHK().ExecuteAssemblyBookStructure()
+    End Sub
+
+    <Fact>
+    Public Sub The_installer_runs_to_its_end_and_its_books_stay()
+        Using StandIn As New SqlServerStandIn(), Licence As New LicenseServiceStandIn()
+            Try
+                CheckProject(StandIn)
+                Install()
+                ' Run again over its own books (a new version's installation) it ends as well.
+                Install()
+                Dim Books As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book()
+                Assert.True(Books.GetId("eFactCancelacion") > 0)
+                Assert.True(Books.GetId("ComprobantesACancelar") > 0)
+                ' The company's book holds what the programs read.
+                Dim Company As String = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName)
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                Assert.Equal("AAA010101AAA", New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo().Rfc)
+            Finally
+                LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
+                LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
+            End Try
+        End Using
     End Sub
 
     <Fact>

@@ -27,11 +27,51 @@ Public Class ProgramTests
             CancellationTests.CheckProject(StandIn)
             WriteConfig(StandIn, Path.GetDirectoryName(Program))
             Using Host As New PipeHost(LORVAVEX.MINETRA.WinForms.Chk_Net.Classes.PipeServerName)
-                ' (on a new project the installer then stops at the certificates' table, see README)
+                ' (the program's installer then asks the licence service, which this test does not start)
                 Assert.Contains("P_100", Host.Run(Program, "admin admin PB_CANCELACION_CFDI_CMD"))
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub The_issued_invoices_window_lists_a_pending_cancellation()
+        Using StandIn As New SqlServerStandIn(), Licence As New LicenseServiceStandIn()
+            Try
+                CancellationTests.CheckProject(StandIn)
+                CancellationTests.Install()
+                Dim SystemDb As String = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+                Dim Company As String = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName)
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), SystemDb)
+                ' Outside production the window groups by the SAT status column, which its designer names by a hidden string.
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("UPDATE [{0}] SET CFDIEnProduccion = 1", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName("eFact_GralConfig")), SystemDb)
+                ' A client's request answered by no one for two days, and one made now, not yet pending.
+                For Each Requested As Date In {Now.AddDays(-2), Now}
+                    Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_FacturasCancelacion_BAL().Save(New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info With {
+                        .Tipo = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente,
+                        .UUID = Guid.NewGuid().ToString(), .RFCEmisor = "AAA010101AAA", .RFCReceptor = "XAXX010101000", .Total = 116, .FechaSolicitud = Requested,
+                        .EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso})
+                Next
+                Using Closer As New DialogCloser(), Window As New LORVAVEX.MINETRA.InvoiceCancellationForm()
+                    Window.SetCancelationType(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente)
+                    Window.Show()
+                    Dim Listed As DataTable = DirectCast(FindGrid(Window).DataSource, DataTable)
+                    Assert.Empty(Closer.Texts)
+                    Assert.Equal(1, CInt(Assert.Single(Listed.Rows.Cast(Of DataRow)())("ID_FACTURA_CANCELACION")))
+                End Using
+            Finally
+                LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
+                LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
+            End Try
+        End Using
+    End Sub
+
+    Private Shared Function FindGrid(ByVal Parent As Control) As DevExpress.XtraGrid.GridControl
+        For Each Child As Control In Parent.Controls
+            Dim Grid As DevExpress.XtraGrid.GridControl = If(TryCast(Child, DevExpress.XtraGrid.GridControl), FindGrid(Child))
+            If Grid IsNot Nothing Then Return Grid
+        Next
+        Return Nothing
+    End Function
 
     <Fact>
     Public Sub A_wrong_password_or_an_unknown_option_is_told_to_the_user()
