@@ -190,8 +190,8 @@ FROM [CONF_BLOQ]
 GO
 
 CREATE VIEW [dbMAESTRA] AS
-SELECT [Id] AS [CVE_BLOQ], ISNULL([HeaderTableName], 'T_' + CAST([Id] AS NVARCHAR(20))) AS [TAB_ENC],
-       ISNULL([DetailTableName], 'TD_' + CAST([Id] AS NVARCHAR(20))) AS [TAB_DET]
+SELECT [Id] AS [CVE_BLOQ], ISNULL(NULLIF([HeaderTableName], ''), 'T_' + CAST([Id] AS NVARCHAR(20))) AS [TAB_ENC],
+       ISNULL(NULLIF([DetailTableName], ''), 'TD_' + CAST([Id] AS NVARCHAR(20))) AS [TAB_DET]
 FROM [CONF_BLOQ]
 GO
 

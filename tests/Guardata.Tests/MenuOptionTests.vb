@@ -71,12 +71,38 @@ Public Class MenuOptionTests
         End Using
     End Sub
 
+    ''' <summary>GAK's window and its year search, pressed as the window opens it on this year: the year's documents of the master book.</summary>
     <Fact>
-    Public Sub The_annual_summary_option_opens_its_chart_window()
-        Using Closer As New DialogCloser()
+    Public Sub The_annual_summary_option_opens_its_chart_window_on_the_years_documents()
+        ' The Guardata module's rights, the installer's step after its reports (it stops before, README); two documents this year, one the year before.
+        Call New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyGuardataPermissions()
+        Dim Maestra As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Subtotal, Iva, Total, Cancelado) VALUES (1, 1, {1}, '3', 'Clientes', 'I', 100, 16, 116, 0), (2, 2, {1}, '3', 'Clientes', 'I', 50, 8, 58, 0), (3, 3, {2}, '3', 'Clientes', 'I', 1, 1, 1, 0)", Maestra, Now.Year, Now.Year - 1), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+        Dim Windows As New List(Of String), Messages As New List(Of String), Summary As DataTable = Nothing
+        Using Closer As New Timer() With {.Interval = 100}
+            ' Closes the windows the option opens, the summary once its search has run (its error messages closed and kept).
+            AddHandler Closer.Tick, Sub()
+                                        For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                            Windows.Add(Window.GetType().Name)
+                                            If TypeOf Window Is Forms.AnnualSummaryForm Then
+                                                Closer.Stop()
+                                                Using Search As New DialogCloser()
+                                                    GetType(Forms.AnnualSummaryForm).GetMethod("Año2ButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                    Messages.AddRange(Search.Texts.Where(Function(t) t <> Window.Text))
+                                                End Using
+                                                Summary = CType(Window.Controls.Find("ResultpivotGridControl", True).Single(), DevExpress.XtraPivotGrid.PivotGridControl).DataSource
+                                                Closer.Start()
+                                            End If
+                                            Window.Close()
+                                        Next
+                                    End Sub
+            Closer.Start()
             Run("GAK")
-            Assert.Equal({"AnnualSummaryForm"}, Closer.Windows)
         End Using
+        Assert.Equal({"AnnualSummaryForm"}, Windows)
+        Assert.Empty(Messages)
+        Dim Month As DataRow = Assert.Single(Summary.Rows.Cast(Of DataRow)())
+        Assert.Equal({Now.Year, 3, 2, 174}, {CInt(Month("Anio")), CInt(Month("Mes")), CInt(Month("Comprobantes")), CInt(Month("Total"))})
     End Sub
 
     ''' <summary>The annual sales and purchases reports, found under the names the installer saved them by: each asks its questions.</summary>

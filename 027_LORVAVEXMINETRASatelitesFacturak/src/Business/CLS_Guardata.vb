@@ -79,7 +79,8 @@ Namespace Business
                 'Report Design
                 BackgroundImageDesign()
 
-                Dim PermissionBAL As New CLS_PermissionBAL
+                ' The Guardata module's rights (EGUARDA), which Guardata's windows read through Guardata.Core's class.
+                Dim PermissionBAL As Object = NewGuardataCore("CLS_PermissionBAL")
                 PermissionBAL.VerifyGuardataPermissions()
 
                 InsertDefaultRegisters()
@@ -625,9 +626,12 @@ Namespace Business
             ReciboBAL.GetOrCreateDefaultFormatPrint()
 
             Dim MaestraBAL As New CLS_gMaestraBAL
-            MaestraBAL.GetOrCreateResumenMensual()
-            MaestraBAL.GetOrCreateResumenAnual()
-            MaestraBAL.GetOrCreateResumenMensualCancelados()
+            ' The summaries are Guardata.Core's: it saves them with their scripts under the names whose procedures
+            ' Guardata's windows read (GAD, GAK).
+            Dim GuardataMaestraBAL As Object = NewGuardataCore("CLS_gMaestraBAL")
+            GuardataMaestraBAL.GetOrCreateResumenMensual()
+            GuardataMaestraBAL.GetOrCreateResumenAnual()
+            GuardataMaestraBAL.GetOrCreateResumenMensualCancelados()
             MaestraBAL.GetOrCreateGetGenericPayments(0)
 
             ' The calls above take no field names. Every call below shares these field-name
@@ -682,6 +686,14 @@ Namespace Business
             BitacoraMultiempresaBAL.GetOrCreateReporteBitacoraEnc()
             BitacoraMultiempresaBAL.GetOrCreateReporteBitacoraDet()
         End Sub
+
+        ''' <summary>
+        ''' A class of Guardata.Core, the fuller copy of this library's class of that name. Guardata.Core references this
+        ''' library, so the class is created by its name.
+        ''' </summary>
+        Private Shared Function NewGuardataCore(ByVal ClassName As String) As Object
+            Return Activator.CreateInstance(Type.GetType("LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer." & ClassName & ", LORVAVEX.MINETRA.Satelites.Guardata.Core", True))
+        End Function
 
         Private Sub CreateFormatReportTypes()
             Dim BLL As New CLS_ReciboBAL
