@@ -77,7 +77,7 @@ Public Class MenuOptionTests
         ' The Guardata module's rights, the installer's step after its reports (it stops before, README); two documents this year, one the year before.
         Call New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyGuardataPermissions()
         Dim Maestra As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
-        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Subtotal, Iva, Total, Cancelado) VALUES (1, 1, {1}, '3', 'Clientes', 'I', 100, 16, 116, 0), (2, 2, {1}, '3', 'Clientes', 'I', 50, 8, 58, 0), (3, 3, {2}, '3', 'Clientes', 'I', 1, 1, 1, 0)", Maestra, Now.Year, Now.Year - 1), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Subtotal, Iva, Total, Cancelado) VALUES (1, 1, {1}, 'Marzo', 'Clientes', 'I', 100, 16, 116, 0), (2, 2, {1}, 'Marzo', 'Clientes', 'I', 50, 8, 58, 0), (3, 3, {2}, 'Marzo', 'Clientes', 'I', 1, 1, 1, 0)", Maestra, Now.Year, Now.Year - 1), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
         Dim Windows As New List(Of String), Messages As New List(Of String), Summary As DataTable = Nothing
         Using Closer As New Timer() With {.Interval = 100}
             ' Closes the windows the option opens, the summary once its search has run (its error messages closed and kept).
@@ -102,7 +102,7 @@ Public Class MenuOptionTests
         Assert.Equal({"AnnualSummaryForm"}, Windows)
         Assert.Empty(Messages)
         Dim Month As DataRow = Assert.Single(Summary.Rows.Cast(Of DataRow)())
-        Assert.Equal({Now.Year, 3, 2, 174}, {CInt(Month("Anio")), CInt(Month("Mes")), CInt(Month("Comprobantes")), CInt(Month("Total"))})
+        Assert.Equal(Now.Year & " Marzo 2 174", String.Format("{0} {1} {2} {3}", CInt(Month("Anio")), Month("Mes"), Month("Comprobantes"), CInt(Month("Total"))))
     End Sub
 
     ''' <summary>The annual sales and purchases reports, found under the names the installer saved them by: each asks its questions.</summary>
