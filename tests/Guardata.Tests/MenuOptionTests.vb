@@ -86,12 +86,15 @@ Public Class MenuOptionTests
                                             Windows.Add(Window.GetType().Name)
                                             If TypeOf Window Is Forms.AnnualSummaryForm Then
                                                 Closer.Stop()
-                                                Using Search As New DialogCloser()
-                                                    GetType(Forms.AnnualSummaryForm).GetMethod("Año2ButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
-                                                    Messages.AddRange(Search.Texts.Where(Function(t) t <> Window.Text))
-                                                End Using
-                                                Summary = CType(Window.Controls.Find("ResultpivotGridControl", True).Single(), DevExpress.XtraPivotGrid.PivotGridControl).DataSource
-                                                Closer.Start()
+                                                Try
+                                                    Using Search As New DialogCloser()
+                                                        GetType(Forms.AnnualSummaryForm).GetMethod("Año2ButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                        Messages.AddRange(Search.Texts.Where(Function(t) t <> Window.Text))
+                                                    End Using
+                                                    Summary = CType(Window.Controls.Find("ResultpivotGridControl", True).Single(), DevExpress.XtraPivotGrid.PivotGridControl).DataSource
+                                                Finally
+                                                    Closer.Start()
+                                                End Try
                                             End If
                                             Window.Close()
                                         Next
