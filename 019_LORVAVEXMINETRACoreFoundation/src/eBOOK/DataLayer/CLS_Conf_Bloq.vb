@@ -28,13 +28,18 @@ Namespace eBOOK.DataLayer
             Return FirstOrNothing(Of CLS_BookInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Id] = @p0", TableName), BookId))
         End Function
 
+        ''' <summary>
+        ''' The book of this name; else the book that an installer made under the folder this name gives after its
+        ''' program's prefix (eFact_PrintTemplate: the folder PrintTemplate).
+        ''' </summary>
         Public Function GetBook(ByVal BookName As String) As CLS_BookInfo
-            Return FirstOrNothing(Of CLS_BookInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Name] = @p0", TableName), BookName))
+            Return If(FirstOrNothing(Of CLS_BookInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Name] = @p0", TableName), BookName)),
+                      FirstOrNothing(Of CLS_BookInfo)(GetTable(ConnectionString, String.Format("SELECT * FROM [{0}] WHERE [Folder] = @p0 AND [Folder] <> ''", TableName), If(BookName, "").Substring(If(BookName, "").IndexOf("_"c) + 1))))
         End Function
 
-        ''' <summary>The Id of the book with this name, 0 when there is none.</summary>
+        ''' <summary>The Id of the book with this name (as GetBook finds it), 0 when there is none.</summary>
         Public Function GetBookId(ByVal BookName As String) As Integer
-            Return Convert.ToInt32(GetValue(ConnectionString, String.Format("SELECT [Id] FROM [{0}] WHERE [Name] = @p0", TableName), BookName))
+            Return If(GetBook(BookName)?.Id, 0)
         End Function
 
         Public Function Insert(ByVal BookInfo As CLS_BookInfo) As Integer

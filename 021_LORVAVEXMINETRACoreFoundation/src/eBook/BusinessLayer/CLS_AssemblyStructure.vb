@@ -45,6 +45,8 @@ Namespace eBook.BusinessLayer
                 Progress.Message = If(Books(i) IsNot Nothing AndAlso Books(i).Book IsNot Nothing, Books(i).Book.Name, String.Empty)
                 Progress.Value = i
                 Dim BookCreated As Boolean
+                ' The book keeps the folder its structure names, under which its data classes look it up (CLS_Conf_Bloq.GetBook).
+                If Books(i) IsNot Nothing AndAlso String.IsNullOrEmpty(Books(i).Book.Folder) Then Books(i).Book.Folder = Books(i).Folder
                 If Books(i) IsNot Nothing Then Call New CLS_Book().VerifyBookStruct(Books(i), BookCreated)
                 If BookCreated Then Created += 1
                 OnProgressPercent(CInt((i + 1) * 100 / Books.Count))
