@@ -234,6 +234,11 @@ Public Class CLS_PrintTemplateDAO
             Dim vMaestra As New CLS_MAESTRA
             vMaestra.ConnectionString = Me.ConnectionString
             Dim vHeaderTableName As String = vMaestra.GetHeaderTableName(LibraryName:=BookName)
+            ' The book's structure (CLS_PrintTemplateBAL.GetPrintTemplatesBookStructure) makes other fields than the
+            ' columns this data class reads and writes: those it lacks are added.
+            For Each Column As String In {CLS_PrintTemplateInfo.FieldName.Descripcion, CLS_PrintTemplateInfo.FieldName.ReportName, CLS_PrintTemplateInfo.FieldName.ReportType, CLS_PrintTemplateInfo.FieldName.Report}
+                If Not PROCNASA.DataAccess.SqlHelper.TableContainsColumn(vHeaderTableName, Column, Me.ConnectionString) Then PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE {0} ADD [{1}] NVARCHAR(100) NULL", vHeaderTableName, Column), Me.ConnectionString)
+            Next
             ' This is a schema change that makes the Report column VARCHAR(MAX), so the length of
             ' stored layout text no longer depends on the column's previous size.
             PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE {0} ALTER COLUMN {1} VARCHAR(MAX) ", vHeaderTableName, CLS_PrintTemplateInfo.FieldName.Report), Me.ConnectionString)

@@ -16,7 +16,8 @@ Public Class ProgramTests
 
     ''' <summary>
     ''' The installer's books all stand after the first run, and once after a second, the certificates' book with its
-    ''' columns. (After the certificates' table it stops at the receipt types' report column, eFO_Report: see README.)
+    ''' columns, and it gets past the print templates: their data class finds their book under its own name and the
+    ''' book has the columns that class writes. (It stops after them at the addendas' XML column: see README.)
     ''' </summary>
     <Fact>
     Public Sub CHKAUTO_installs_the_books_once_and_reports_its_progress()
@@ -34,6 +35,10 @@ Public Class ProgramTests
                 Assert.Equal(2, CInt(Own.ExecuteScalar()))
                 ' The certificates' book has the columns its data class writes.
                 Assert.Equal(0, CInt(Certificates.ExecuteScalar()))
+                Dim PrintTemplates As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = StandIn.ConnectionString("System")}.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.CLS_PrintTemplateDAO.BookName)
+                Using Columns As New Data.SqlClient.SqlCommand(String.Format("SELECT COUNT(TemplateName) + COUNT(ReportName) + COUNT(ReportType) + COUNT(Report) FROM [{0}]", PrintTemplates), Connection)
+                    Assert.Equal(0, CInt(Columns.ExecuteScalar()))
+                End Using
             End Using
         End Using
     End Sub
