@@ -1,7 +1,8 @@
 -- Database System (the project's eBook database, CONFIG.DbSystem): the audit log written at sign-in
 -- and from the menus (Funciones.push_bitacora_/push_error_), the local licence table read at
 -- start (CLS_LIC_LOCAL.ReadLicInfo; left empty: the licence check stays in force) and the option
--- menus (CLS_ITEMS, CLS_ITEMS_FILE).
+-- menus (CLS_ITEMS, CLS_ITEMS_FILE). Facturak's pending received CFDs (CLS_ReceivedComprobanteDAO.GetPendingCFD)
+-- read a book's document in it by table, UUID and date (Tabla, UUID, FechaAlta).
 
 CREATE TABLE Bitacora (
     ID INT IDENTITY(1,1) PRIMARY KEY,
@@ -10,7 +11,10 @@ CREATE TABLE Bitacora (
     Fecha DATETIME NULL,
     Tipo INT NULL,
     Eventos NVARCHAR(MAX) NULL,
-    Terminal NVARCHAR(100) NULL
+    Terminal NVARCHAR(100) NULL,
+    Tabla NVARCHAR(128) NULL,
+    UUID NVARCHAR(100) NULL,
+    FechaAlta DATETIME NULL
 )
 GO
 
@@ -187,6 +191,51 @@ CREATE VIEW [dbCONF_BLOQ] AS
 SELECT [Id] AS [CVE_BLOQ], [Name] AS [DES_BLOQ], CASE WHEN ISNULL([Status], 0) = 0 THEN 'A' ELSE 'I' END AS [ESTATUS],
        [InitialFolio] AS [FOL_INI], [ActualFolio] AS [FOL_ACT], [TemplateId] AS [CVE_DOC]
 FROM [CONF_BLOQ]
+GO
+
+-- Facturak's received CFDs: the book eFact_ReceivedCFD that its data class (CLS_ReceivedComprobanteDAO.BookName) and
+-- Guardata's CFD import read and write, which no installer makes, with its header table under the name the data
+-- class's fixed SQL gives it (<book>_Header, GetPendingCFD): the book's fixed columns, then those the data class reads
+-- (CLS_ComprobanteDAO.GetComprobante, the CLS_ComprobanteInfo.k_* names), the import's status and errors (Status 'A'
+-- for an active one, NumErrores, FechaAlta, FechaUltimaModificacion) and the internal check's message (MENSAJE).
+-- Archivo_CFD: the files (Proceso XML or BIN, the PDF) of a book's CFDs, by table and UUID.
+INSERT INTO [CONF_BLOQ] ([Name], [Description], [Status], [InitialFolio], [ActualFolio], [HeaderTableName])
+VALUES ('eFact_ReceivedCFD', 'Comprobantes recibidos', 0, 1, 1, 'eFact_ReceivedCFD_Header')
+GO
+
+CREATE TABLE [eFact_ReceivedCFD_Header] (
+    [CVE_ENC] INT NULL, [CVE_BLOQ] INT NULL, [Num_Doc] INT NOT NULL PRIMARY KEY, [FHA_ALTA] DATETIME NULL, [FHA_CAMBIO] DATETIME NULL,
+    [USUARIO] NVARCHAR(50) NULL, [ULTIMOUSR] NVARCHAR(50) NULL, [ACTUALIZADO] BIT NULL, [NUMDOCPADRE] INT NULL, [BLQPADRE] INT NULL,
+    [CONT_ENC] INT NULL, [Dato_Id] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, [Id] AS ([Num_Doc]),
+    [eFact_ReceivedCFD_Header_Id] AS ([Num_Doc]), [Doc_Cve_Doc] AS ([Num_Doc]), [Bok_Cve_Bol] AS ([CVE_BLOQ]),
+    [UUID] NVARCHAR(100) NULL, [Version] NVARCHAR(10) NULL, [CFDXML] NVARCHAR(MAX) NULL, [ComprobanteBookId] INT NULL,
+    [FolioApprovalNumber] INT NOT NULL DEFAULT 0, [FolioApprovalYear] INT NOT NULL DEFAULT 0, [FolioSeries] NVARCHAR(50) NULL,
+    [FolioNumber] NVARCHAR(50) NULL, [CertificateSerialNumber] NVARCHAR(50) NULL, [OriginalString] NVARCHAR(MAX) NULL,
+    [DigitalSeal] NVARCHAR(MAX) NULL, [InvoiceDate] DATETIME NULL, [CreatedOn] DATETIME NULL, [OperationType] INT NOT NULL DEFAULT 0,
+    [SerieId] INT NOT NULL DEFAULT 0, [OperationBookId] INT NULL, [OperationId] INT NOT NULL DEFAULT 0, [IsSent] BIT NOT NULL DEFAULT 0,
+    [IsCancelled] BIT NOT NULL DEFAULT 0, [isCancelledSAT] BIT NULL, [CancelledOn] DATETIME NULL, [CancelledOnSAT] DATETIME NULL,
+    [AcuseCancelado] NVARCHAR(MAX) NULL, [EstatusSAT] NVARCHAR(50) NULL, [FechaActualizacionSAT] DATETIME NULL,
+    [ReceptorRfc] NVARCHAR(20) NULL, [ReceptorName] NVARCHAR(250) NULL, [EmisorRFC] NVARCHAR(20) NULL, [EmisorName] NVARCHAR(250) NULL,
+    [EmisorClave] NVARCHAR(50) NULL, [Email] NVARCHAR(250) NULL, [SubTotal] DECIMAL(18, 6) NOT NULL DEFAULT 0,
+    [Iva] DECIMAL(18, 6) NOT NULL DEFAULT 0, [IvaRetenido] DECIMAL(18, 6) NULL, [IsrRetenido] DECIMAL(18, 6) NULL,
+    [Total] DECIMAL(18, 6) NOT NULL DEFAULT 0, [TotalEnLetras] NVARCHAR(500) NULL, [Moneda] NVARCHAR(10) NULL,
+    [MonedaPesos] NVARCHAR(10) NULL, [Paridad] DECIMAL(18, 6) NULL, [FechaTimbrado] DATETIME NULL, [CertificadoSAT] NVARCHAR(50) NULL,
+    [TimbreDigital] NVARCHAR(MAX) NULL, [LugarExpedicion] NVARCHAR(250) NULL, [IsPaid] BIT NULL, [PaidOn] DATETIME NULL,
+    [IsProgramado] BIT NULL, [IsInGuardata] BIT NULL, [IsValid] BIT NULL, [IsCancelledInGuardata] BIT NULL, [PSECFDI] INT NULL,
+    [PSECFDICAN] INT NULL, [EstatusCancelacion] INT NULL, [FolioCancelacion] NVARCHAR(100) NULL, [EstatusRelacion] BIT NULL,
+    [EstadoPagado] INT NULL, [NumeroControl] NVARCHAR(50) NULL, [ClaveCliente] NVARCHAR(50) NULL, [IDCliente] INT NULL,
+    [Departamento] NVARCHAR(100) NULL, [Sucursal] NVARCHAR(100) NULL, [AgrupacionId] INT NULL, [PDFFile] NVARCHAR(500) NULL,
+    [Status] NVARCHAR(1) NULL, [NumErrores] INT NOT NULL DEFAULT 0, [FechaAlta] DATETIME NULL, [FechaUltimaModificacion] DATETIME NULL,
+    [MENSAJE] NVARCHAR(MAX) NULL
+)
+GO
+
+CREATE TABLE [Archivo_CFD] (
+    [Id] INT IDENTITY(1,1) PRIMARY KEY,
+    [Tabla] NVARCHAR(128) NULL,
+    [Proceso] NVARCHAR(10) NULL,
+    [UUID] NVARCHAR(100) NULL
+)
 GO
 
 CREATE VIEW [dbMAESTRA] AS

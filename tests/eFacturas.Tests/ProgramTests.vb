@@ -40,28 +40,37 @@ Public Class ProgramTests
         Dim Program As String = New Uri(GetType(MainRibbonForm).Assembly.CodeBase).LocalPath
         Dim WorkFolder As String = Path.Combine(Path.GetTempPath(), "efacturas-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(WorkFolder)
-        Using StandIn As New SqlServerStandIn()
-            ' The folder is named as the program names it (StartupPath & "\"), so that both find the same file.
-            WriteConfig(StandIn, Path.GetDirectoryName(Program) & "\")
-            ' The company the pending invoices are looked for, in its book, as the installer makes it.
-            LORVAVEX.EVRERA.GLOBAL.CONFIG = StandIn.Config()
-            LORVAVEX.EVRERA.GLOBAL.gUsuario = New LORVAVEX.EVRERA.Classes.CLS_USUARIO With {.ID = 1, .Login = "admin"}
-            Call New CompanyBook().ExecuteAssemblyBookStructure()
-            Dim Company As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(Books.DefaultBooks.CLS_CompaniaBAL.BookName)
-            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), StandIn.ConnectionString("System"))
-            ' The mail server and the administrator the report goes to, in the client configuration.
-            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE CONFIG99 SET SmtpServer = '127.0.0.1', SmtpPort = 25, SmtpLogin = 'facturas@example.com', SmtpPass = 'x', AdministratorEmail = 'admin@example.com'", StandIn.ConnectionString("Estuder"))
-            ' OPC133: the pending invoices are looked for to send by mail; the run ends in the log.
-            Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" admin admin OPC133", Program)) With {.UseShellExecute = False, .WorkingDirectory = WorkFolder}
-            Using Run As Process = Process.Start(Start)
-                Dim Ended As Boolean = Run.WaitForExit(120000)
-                If Not Ended Then Run.Kill()
-                Assert.True(Ended, "eFacturas did not end its command")
+        Using Mail As New SmtpReceiver()
+            Using StandIn As New SqlServerStandIn()
+                ' The folder is named as the program names it (StartupPath & "\"), so that both find the same file.
+                WriteConfig(StandIn, Path.GetDirectoryName(Program) & "\")
+                ' The company the pending invoices are looked for, in its book, as the installer makes it.
+                LORVAVEX.EVRERA.GLOBAL.CONFIG = StandIn.Config()
+                LORVAVEX.EVRERA.GLOBAL.gUsuario = New LORVAVEX.EVRERA.Classes.CLS_USUARIO With {.ID = 1, .Login = "admin"}
+                Call New CompanyBook().ExecuteAssemblyBookStructure()
+                Dim Company As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(Books.DefaultBooks.CLS_CompaniaBAL.BookName)
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), StandIn.ConnectionString("System"))
+                ' A received CFD pending to be told to its supplier: active, without errors, its XML filed and no PDF.
+                LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_ReceivedComprobanteDAO.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+                    New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("UUID", "5FB2822E-396D-4725-8521-CDC4BDD20CCF"),
+                    New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Status", "A"),
+                    New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FechaAlta", Now)}, Nothing, StandIn.ConnectionString("System"))
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("INSERT INTO Archivo_CFD (Tabla, Proceso, UUID) VALUES ('eFact_ReceivedCFD_Header', 'XML', '5FB2822E-396D-4725-8521-CDC4BDD20CCF')", StandIn.ConnectionString("System"))
+                ' The mail server (the test's, on its port) and the administrator the report goes to, in the client configuration.
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("UPDATE CONFIG99 SET SmtpServer = '127.0.0.1', SmtpPort = {0}, SmtpLogin = 'facturas@example.com', SmtpPass = 'x', AdministratorEmail = 'admin@example.com'", Mail.Port), StandIn.ConnectionString("Estuder"))
+                ' OPC133: the pending received CFDs are looked for and their report mailed to the administrator; the run ends in the log.
+                Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" admin admin OPC133", Program)) With {.UseShellExecute = False, .WorkingDirectory = WorkFolder}
+                Using Run As Process = Process.Start(Start)
+                    Dim Ended As Boolean = Run.WaitForExit(120000)
+                    If Not Ended Then Run.Kill()
+                    Assert.True(Ended, "eFacturas did not end its command")
+                End Using
             End Using
+            Dim Log As String = String.Join(Environment.NewLine, Directory.GetFiles(WorkFolder, "*.txt", SearchOption.AllDirectories).Select(AddressOf File.ReadAllText))
+            Directory.Delete(WorkFolder, True)
+            Assert.Contains("comprobantes por correo terminada y con envios por correo", Log)
+            Assert.Contains(Mail.Messages, Function(Message) Message.Contains("admin@example.com"))
         End Using
-        Dim Log As String = String.Join(Environment.NewLine, Directory.GetFiles(WorkFolder, "*.txt", SearchOption.AllDirectories).Select(AddressOf File.ReadAllText))
-        Directory.Delete(WorkFolder, True)
-        Assert.Contains("comprobantes por correo terminada", Log)
     End Sub
 
     <Fact>
