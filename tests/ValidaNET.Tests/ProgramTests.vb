@@ -43,6 +43,24 @@ Public Class ProgramTests
         End Using
     End Sub
 
+    ''' <summary>VFR &lt;UUID&gt;: the XML of a received CFDI saved in the received book, found by its UUID, is shown.</summary>
+    <Fact>
+    Public Sub VFR_shows_the_XML_of_a_received_CFDI_found_by_its_UUID()
+        Using StandIn As New SqlServerStandIn(), Closer As New DialogCloser()
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = StandIn.Config()
+            LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_ReceivedComprobanteDAO.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("UUID", "0C8E2F4A-7B1D-4C5E-9A3F-6D2B8E1C4F70"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FolioSeries", "R"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FolioNumber", "17"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("CFDXML", "<cfdi:Comprobante Serie=""R"" Folio=""17"" />"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("InvoiceDate", Today),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("CreatedOn", Today)}, Nothing, StandIn.ConnectionString("System"))
+            MOD_General.VerXMLFact("0C8E2F4A-7B1D-4C5E-9A3F-6D2B8E1C4F70")
+            ' The viewer of the CFDI, titled with its series and folio, and no "No existe el comprobante".
+            Assert.Equal({"R17"}, Closer.Texts)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CHKAUTO_tells_its_host_the_error_of_a_project_without_the_book_catalogue()
         Using StandIn As New SqlServerStandIn()
