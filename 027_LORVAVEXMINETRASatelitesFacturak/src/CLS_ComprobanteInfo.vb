@@ -1251,10 +1251,11 @@ Public Class CLS_ComprobanteInfo
     Public Const k_UUID As String = "UUID"
     Public Const k_Version As String = "Version"
     Public Const BookName As String = "BookName"
-    Public Const const_EmisorRFC As String = "const_EmisorRFC"
-    Public Const const_Folio As String = "const_Folio"
-    Public Const const_Serie As String = "const_Serie"
-    Public Const const_UUID As String = "const_UUID"
+    ' The columns the received CFDs' data class filters by: those that hold the issuer, series, folio and UUID it reads (k_*).
+    Public Const const_EmisorRFC As String = k_EmisorRFC
+    Public Const const_Folio As String = k_FolioNumber
+    Public Const const_Serie As String = k_FolioSeries
+    Public Const const_UUID As String = k_UUID
     Public Enum eComprobanteType
         Factura
     End Enum
