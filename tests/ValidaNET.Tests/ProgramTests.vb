@@ -16,7 +16,8 @@ Public Class ProgramTests
 
     ''' <summary>
     ''' The installer's books all stand after the first run, and once after a second, the certificates' book with its
-    ''' columns. (After the certificates' table it stops at the receipt types' report column, eFO_Report: see README.)
+    ''' columns, and it gets past the print templates: their data class finds their book under its own name and the
+    ''' book has the columns that class writes. (It stops after them at the addendas' XML column: see README.)
     ''' </summary>
     <Fact>
     Public Sub CHKAUTO_installs_the_books_once_and_reports_its_progress()
@@ -34,7 +35,29 @@ Public Class ProgramTests
                 Assert.Equal(2, CInt(Own.ExecuteScalar()))
                 ' The certificates' book has the columns its data class writes.
                 Assert.Equal(0, CInt(Certificates.ExecuteScalar()))
+                Dim PrintTemplates As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = StandIn.ConnectionString("System")}.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.CLS_PrintTemplateDAO.BookName)
+                Using Columns As New Data.SqlClient.SqlCommand(String.Format("SELECT COUNT(TemplateName) + COUNT(ReportName) + COUNT(ReportType) + COUNT(Report) FROM [{0}]", PrintTemplates), Connection)
+                    Assert.Equal(0, CInt(Columns.ExecuteScalar()))
+                End Using
             End Using
+        End Using
+    End Sub
+
+    ''' <summary>VFR &lt;UUID&gt;: the XML of a received CFDI saved in the received book, found by its UUID, is shown.</summary>
+    <Fact>
+    Public Sub VFR_shows_the_XML_of_a_received_CFDI_found_by_its_UUID()
+        Using StandIn As New SqlServerStandIn(), Closer As New DialogCloser()
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = StandIn.Config()
+            LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_ReceivedComprobanteDAO.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("UUID", "0C8E2F4A-7B1D-4C5E-9A3F-6D2B8E1C4F70"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FolioSeries", "R"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FolioNumber", "17"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("CFDXML", "<cfdi:Comprobante Serie=""R"" Folio=""17"" />"),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("InvoiceDate", Today),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("CreatedOn", Today)}, Nothing, StandIn.ConnectionString("System"))
+            MOD_General.VerXMLFact("0C8E2F4A-7B1D-4C5E-9A3F-6D2B8E1C4F70")
+            ' The viewer of the CFDI, titled with its series and folio, and no "No existe el comprobante".
+            Assert.Equal({"R17"}, Closer.Texts)
         End Using
     End Sub
 
