@@ -38,16 +38,27 @@ namespace AuditaNETCore.Tests
         private int Count(string sql) => Convert.ToInt32(SqlHelper.ExecuteScalar(sql, cs));
 
         [Fact]
-        public void ChkAuditaNET_RunsUpToTheCatalogueOfTheMinetraDataServer_AndRollsBackWithoutIt()
+        public void ChkAuditaNET_RunsWithTheSatProductKeysWorkbook_UpToTheHiddenScriptOfThe8020Report_AndRollsBack()
         {
-            // Every step before it (the client configuration's column, the books with Paper's, the first rows of the
-            // settings books) passes; the SAT's product-key catalogue is downloaded from the Minetra data server, which the
-            // first commit gives no address of, and read from the working folder, where it is missing.
-            File.Delete(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx"));
+            // The SAT's product-key workbook, which the Minetra data server would give, put in the working folder.
+            using (var workbook = new ClosedXML.Excel.XLWorkbook())
+            {
+                var sheet = workbook.AddWorksheet("c_ClaveProdServ");
+                sheet.Cell(1, 1).Value = "c_ClaveProdServ";
+                sheet.Cell(1, 2).Value = "Descripción";
+                sheet.Cell(2, 1).Value = "01010101";
+                sheet.Cell(2, 2).Value = "No existe en el catálogo";
+                sheet.Cell(3, 1).Value = "10101500";
+                sheet.Cell(3, 2).Value = "Animales vivos de granja";
+                workbook.SaveAs(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx"));
+            }
             var ex = Assert.Throws<Exception>(() => new ChkAuditaNET().ExecuteAssemblyBookStructure());
-            Assert.StartsWith("ExecuteAssemblyBookStructure: Error al leer datos de fichero excel.", ex.Message);
-            Assert.Contains("claveprodserv.xlsx", ex.Message);
-            Assert.Equal(0, Count("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name IN ('gMaestraSAT', 'ConfPaper', 'ConfigERP')"));
+            // Every step before it passes, the load of the keys too (it reads and removes the workbook); the 80/20 clients'
+            // report's script is hidden text (CLS_gMaestraDAL.GerReporteVentasClientes8020GenericScript), sent as its numbers.
+            Assert.StartsWith("ExecuteAssemblyBookStructure: Error in SqlHelper.ExecuteNonQuery()", ex.Message);
+            Assert.Contains("Query: 917284291", ex.Message);
+            Assert.False(File.Exists(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx")));
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name IN ('CFDIClaveProdServSAT', 'gMaestraSAT', 'ConfPaper')"));
         }
 
         [Fact]

@@ -361,26 +361,6 @@ Namespace Business
             Return True
         End Function
 
-        ''' <summary>
-        ''' Loads the SAT's catalogue of product and service keys into the book (as VerifyData does) when a program
-        ''' installs its default records.
-        ''' </summary>
-        Public Sub InsertDefaultRecords()
-            VerifyData()
-        End Sub
-
-        ''' <summary>
-        ''' Indexes the book's table by key (with the description), once; the lookups of the imports search by key.
-        ''' </summary>
-        Public Function CreateClaveProductoServicioIndex() As Boolean
-            Dim TableName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(m_BookName)
-            If String.IsNullOrWhiteSpace(TableName) Then Throw New Exception(String.Format("No fue posible encontrar la tabla del book [{0}]", m_BookName))
-            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format(
-                "IF NOT EXISTS (SELECT name FROM sysindexes WHERE name = 'idx_{0}_CLAVEPRODUCTOSERVICIO') CREATE NONCLUSTERED INDEX [idx_{0}_CLAVEPRODUCTOSERVICIO] ON [dbo].[{0}] ([{1}] ASC) INCLUDE ([{2}])",
-                TableName, EntityObjects.CLS_CFDIClaveProdServInfo.FieldName.Clave, EntityObjects.CLS_CFDIClaveProdServInfo.FieldName.Descripcion), PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 900)
-            Return True
-        End Function
-
     End Class
 
 End Namespace
