@@ -37,21 +37,27 @@ namespace AuditaNETCore.Tests
 
         private int Count(string sql) => Convert.ToInt32(SqlHelper.ExecuteScalar(sql, cs));
 
-        [Fact]
-        public void ChkAuditaNET_RunsWithTheSatProductKeysWorkbook_UpToTheHiddenScriptOfThe8020Report_AndRollsBack()
+        /// <summary>The SAT's product-key workbook, which the Minetra data server would give, put in the working folder.</summary>
+        internal static void PutProductKeysWorkbook(params string[] keys)
         {
-            // The SAT's product-key workbook, which the Minetra data server would give, put in the working folder.
             using (var workbook = new ClosedXML.Excel.XLWorkbook())
             {
                 var sheet = workbook.AddWorksheet("c_ClaveProdServ");
                 sheet.Cell(1, 1).Value = "c_ClaveProdServ";
                 sheet.Cell(1, 2).Value = "Descripción";
-                sheet.Cell(2, 1).Value = "01010101";
-                sheet.Cell(2, 2).Value = "No existe en el catálogo";
-                sheet.Cell(3, 1).Value = "10101500";
-                sheet.Cell(3, 2).Value = "Animales vivos de granja";
+                for (int i = 0; i < keys.Length; i++)
+                {
+                    sheet.Cell(i + 2, 1).Value = keys[i];
+                    sheet.Cell(i + 2, 2).Value = "Producto " + keys[i];
+                }
                 workbook.SaveAs(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx"));
             }
+        }
+
+        [Fact]
+        public void ChkAuditaNET_RunsWithTheSatProductKeysWorkbook_UpToTheHiddenScriptOfThe8020Report_AndRollsBack()
+        {
+            PutProductKeysWorkbook("01010101", "10101500");
             var ex = Assert.Throws<Exception>(() => new ChkAuditaNET().ExecuteAssemblyBookStructure());
             // Every step before it passes, the load of the keys too (it reads and removes the workbook); the 80/20 clients'
             // report's script is hidden text (CLS_gMaestraDAL.GerReporteVentasClientes8020GenericScript), sent as its numbers.

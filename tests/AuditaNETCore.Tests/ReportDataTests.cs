@@ -81,6 +81,21 @@ namespace AuditaNETCore.Tests
         }
 
         [Fact]
+        public void ProductKeysCatalogue_IsLoadedFromTheSatsWorkbook_ReplacingWhatTheBookHeld()
+        {
+            new Books(new CLS_CFDIClaveProdServBAL().GetBookStructure("AuditaNET")).ExecuteAssemblyBookStructure();
+
+            InstallerTests.PutProductKeysWorkbook("01010101", "10101500", "10101501");
+            new CLS_CFDIClaveProdServBAL().InsertDefaultRecords();
+            InstallerTests.PutProductKeysWorkbook("10101500", "10101502");
+            new CLS_CFDIClaveProdServBAL().InsertDefaultRecords();
+
+            DataTable keys = SqlHelper.ExecuteDatatable("SELECT Clave, Descripcion FROM CFDIClaveProdServSAT ORDER BY Num_Doc", cs);
+            Assert.Equal(new[] { "10101500", "10101502" }, keys.Rows.Cast<DataRow>().Select(r => r["Clave"].ToString()));
+            Assert.Equal("Producto 10101502", keys.Rows[1]["Descripcion"]);
+        }
+
+        [Fact]
         public void ExpenseReport_JoinsTheTaxesOfAnInvoiceThatCarriesTwo()
         {
             MasterTable();
