@@ -37,17 +37,34 @@ namespace AuditaNETCore.Tests
 
         private int Count(string sql) => Convert.ToInt32(SqlHelper.ExecuteScalar(sql, cs));
 
-        [Fact]
-        public void ChkAuditaNET_RunsUpToTheCatalogueOfTheMinetraDataServer_AndRollsBackWithoutIt()
+        /// <summary>The SAT's product-key workbook, which the Minetra data server would give, put in the working folder.</summary>
+        internal static void PutProductKeysWorkbook(params string[] keys)
         {
-            // Every step before it (the client configuration's column, the books with Paper's, the first rows of the
-            // settings books) passes; the SAT's product-key catalogue is downloaded from the Minetra data server, which the
-            // first commit gives no address of, and read from the working folder, where it is missing.
-            File.Delete(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx"));
+            using (var workbook = new ClosedXML.Excel.XLWorkbook())
+            {
+                var sheet = workbook.AddWorksheet("c_ClaveProdServ");
+                sheet.Cell(1, 1).Value = "c_ClaveProdServ";
+                sheet.Cell(1, 2).Value = "Descripción";
+                for (int i = 0; i < keys.Length; i++)
+                {
+                    sheet.Cell(i + 2, 1).Value = keys[i];
+                    sheet.Cell(i + 2, 2).Value = "Producto " + keys[i];
+                }
+                workbook.SaveAs(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx"));
+            }
+        }
+
+        [Fact]
+        public void ChkAuditaNET_RunsWithTheSatProductKeysWorkbook_UpToTheHiddenScriptOfThe8020Report_AndRollsBack()
+        {
+            PutProductKeysWorkbook("01010101", "10101500");
             var ex = Assert.Throws<Exception>(() => new ChkAuditaNET().ExecuteAssemblyBookStructure());
-            Assert.StartsWith("ExecuteAssemblyBookStructure: Error al leer datos de fichero excel.", ex.Message);
-            Assert.Contains("claveprodserv.xlsx", ex.Message);
-            Assert.Equal(0, Count("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name IN ('gMaestraSAT', 'ConfPaper', 'ConfigERP')"));
+            // Every step before it passes, the load of the keys too (it reads and removes the workbook); the 80/20 clients'
+            // report's script is hidden text (CLS_gMaestraDAL.GerReporteVentasClientes8020GenericScript), sent as its numbers.
+            Assert.StartsWith("ExecuteAssemblyBookStructure: Error in SqlHelper.ExecuteNonQuery()", ex.Message);
+            Assert.Contains("Query: 917284291", ex.Message);
+            Assert.False(File.Exists(Path.Combine(Environment.CurrentDirectory, "claveprodserv.xlsx")));
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM CONF_BLOQ WHERE Name IN ('CFDIClaveProdServSAT', 'gMaestraSAT', 'ConfPaper')"));
         }
 
         [Fact]
