@@ -22,6 +22,8 @@ namespace AuditaNET.Forms
             GridControl grid = new GridControl() { Dock = DockStyle.Fill };
             grid.MainView = new GridView(grid);
             parent.Controls.Add(grid);
+            // in front of the ribbon window's client panel, which fills the same space
+            grid.BringToFront();
             return grid;
         }
 
@@ -109,17 +111,11 @@ namespace AuditaNET.Forms
         public xANC110010_MISATIX.GeneralSettings CurrentSettings_Misatix { get; set; }
     }
 
-    /// <summary>Monitor of the SAT web-service requests (ANCN).</summary>
-    public class xANC350010 : eBookGeneralRibbonForm
-    {
-        public bool LoadByUser { get; set; }
-        public bool AutoStart { get; set; }
-        public int NumDoc_Solicitud { get; set; }
-        public int BusquedaCancelado { get; set; }
-    }
-
-    /// <summary>History of the SAT web-service requests (ANCQ).</summary>
-    public class xANC380010 : eBookGeneralRibbonForm
+    /// <summary>
+    /// Monitor of the SAT web-service requests (ANCN): the monitor xANC350011 (ANFB), which the option opens with the
+    /// same members and under the same instance name; it lists the pending requests and verifies them with the SAT.
+    /// </summary>
+    public class xANC350010 : AuditaNET.Forms.SATWSProcess.xANC350011
     {
     }
 
@@ -361,17 +357,56 @@ namespace AuditaNET.Forms.ERP
     {
     }
 
-    /// <summary>Payment complements (ANDD): C for clients, P for suppliers.</summary>
+    /// <summary>
+    /// Payment complements (ANDD): the payments of the SAT CFDI of clients (Tipo C) or suppliers (P), by payment date,
+    /// from the dates chosen (this month when it opens), as the payments window xANC660010 queries them.
+    /// </summary>
     public class xERP130010 : eBookGeneralRibbonForm
     {
         public string Tipo { get; set; }
         public bool isAuto { get; set; }
+        public readonly GridControl PagosGridControl;
+        private readonly DateEdit FechaInicialDateEdit;
+        private readonly DateEdit FechaFinalDateEdit;
+
+        public xERP130010()
+        {
+            PagosGridControl = DialogLayout.AddGrid(this);
+            Panel filters = new Panel() { Dock = DockStyle.Top, Height = 52 };
+            FechaFinalDateEdit = DialogLayout.AddField(filters, "Fecha final", new DateEdit());
+            FechaInicialDateEdit = DialogLayout.AddField(filters, "Fecha inicial", new DateEdit());
+            SimpleButton search = new SimpleButton() { Text = "Buscar", Dock = DockStyle.Right };
+            search.Click += (s, e) => LoadData();
+            filters.Controls.Add(search);
+            Controls.Add(filters);
+            // below the ribbon, above the grid
+            Controls.SetChildIndex(filters, 1);
+            Load += (s, e) =>
+            {
+                Text = Tipo == "C" ? "Complementos de pago de clientes" : "Complementos de pago de proveedores";
+                FechaInicialDateEdit.DateTime = new DateTime(DateTime.Today.Year, DateTime.Today.Month, 1);
+                FechaFinalDateEdit.DateTime = DateTime.Today;
+                LoadData();
+            };
+        }
+
+        private void LoadData()
+        {
+            try
+            {
+                PagosGridControl.DataSource = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_ComplementosPagosSATBAL()
+                    .GetPagos(FechaInicialDateEdit.DateTime, FechaFinalDateEdit.DateTime, true, Tipo == "C" ? "Clientes" : "Proveedores");
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(string.Format("LoadData: {0}", ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+        }
     }
 
-    /// <summary>Report of the payment complements (ANFF): C for clients, P for suppliers, with automatic reconciliation.</summary>
-    public class xERP130011 : eBookGeneralRibbonForm
+    /// <summary>Report of the payment complements (ANFF): the payments of xERP130010, C for clients, P for suppliers, with automatic reconciliation.</summary>
+    public class xERP130011 : xERP130010
     {
-        public string Tipo { get; set; }
         public bool AutoConciliacion { get; set; }
     }
 

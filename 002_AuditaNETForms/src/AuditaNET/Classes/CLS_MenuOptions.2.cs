@@ -536,7 +536,7 @@ namespace AuditaNET.Classes
                     performResumenSATWS(m_ParameterList);
                     break;
                 case "ANCQ":
-                    performForm(new xANC380010());
+                    performForm(new xANC650010());
                     break;
                 case "ANCR":
                     if (m_ParameterList != null && m_ParameterList.Count > 0)

@@ -86,15 +86,15 @@ Namespace eBOOK.DataLayer
             Next
         End Sub
 
-        ''' <summary>Column definitions of the template's fields of one section.</summary>
+        ''' <summary>Column definitions of the template's fields of one section: dates and times as DATETIME, checks (SINO) as BIT, numbers as FLOAT (the types the books' readers convert from), the rest as text.</summary>
         Private Function TemplateFields(ByVal TemplateId As Integer, ByVal Section As Char) As List(Of String)
             Dim Result As New List(Of String)
             For Each Row As DataRow In GetTable(ConnectionString, String.Format("SELECT [Nombre], [Longitud], [F_Obs] FROM [{0}] WHERE [Cve_Doc] = @p0 AND [Tipo_Sec] = @p1", CLS_DOC_GRL01.TableName), TemplateId, CStr(Section)).Rows
                 Dim Kind As String = Convert.ToString(Row("F_Obs"))
-                Result.Add(String.Format("[{0}] {1} NULL", Row("Nombre"), If(Kind = "1" OrElse Kind = "2", "DATETIME", String.Format("NVARCHAR({0})", Math.Max(1, Convert.ToInt32(If(IsDBNull(Row("Longitud")), 50, Row("Longitud"))))))))
+                Result.Add(String.Format("[{0}] {1} NULL", Row("Nombre"), If(Kind = "1" OrElse Kind = "2", "DATETIME", If(Kind = "3", "BIT", String.Format("NVARCHAR({0})", Math.Max(1, Convert.ToInt32(If(IsDBNull(Row("Longitud")), 50, Row("Longitud")))))))))
             Next
             For Each Row As DataRow In GetTable(ConnectionString, String.Format("SELECT [Nombre] FROM [{0}] WHERE [Cve_Doc] = @p0 AND [Tipo_Sec] = @p1", CLS_Doc_Num03.TableName), TemplateId, CStr(Section)).Rows
-                Result.Add(String.Format("[{0}] DECIMAL(18, 6) NULL", Row("Nombre")))
+                Result.Add(String.Format("[{0}] FLOAT NULL", Row("Nombre")))
             Next
             For Each Row As DataRow In GetTable(ConnectionString, String.Format("SELECT [FieldName] FROM [{0}] WHERE [TemplateId] = @p0 AND [SectionType] = @p1", CLS_DOC_CVE02.TableName), TemplateId, CStr(Section)).Rows
                 Result.Add(String.Format("[{0}] NVARCHAR(50) NULL", Row("FieldName")))

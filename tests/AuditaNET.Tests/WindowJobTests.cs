@@ -1,0 +1,167 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using AuditaNET.Classes;
+using DevExpress.XtraGrid;
+using LORVAVEX.EVRERA;
+using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
+using Xunit;
+
+namespace AuditaNET.Tests
+{
+    /// <summary>
+    /// The program's database after its installer's books and rights (ChkAuditaNET's book pass and
+    /// VerifyAuditaNetPermissions), with what a try puts in: the company, a SAT web-service request and a client's
+    /// payment CFDI of today with its payment, and the general configuration saved (the monitor reads its download frequency).
+    /// </summary>
+    public sealed class InstalledProgram : IDisposable
+    {
+        public const string RequestId = "4e3a9c1b-1111-2222-3333-444455556666";
+        public const string PaymentUuid = "11111111-2222-3333-4444-555555555555";
+        public readonly ProgramDatabase Db = new ProgramDatabase();
+
+        public InstalledProgram()
+        {
+            SignIn();
+            foreach (var book in new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ChkAuditaNET().GetDefaultBookStruct())
+            {
+                bool made = false;
+                if (book != null) new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(book, ref made);
+            }
+            new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyAuditaNetPermissions();
+            string cs = GLOBAL.CONFIG.SystemConnectionString;
+            var books = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA();
+            SqlHelper.ExecuteNonQuery("INSERT INTO " + books.GetHeaderTableName("eFact_CompanyInfo") + " (Num_Doc, registeredCode, registeredName) VALUES (1, 'XAXX010101000', 'Empresa')", cs);
+            new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().Save(new SATProcessCore.EntityObjects.CLS_GeneralConfig_Info { OutputPath = "" });
+            new CLS_Solicitud_BAL().Save(new CLS_SolicitudInfo
+            {
+                IdSolicitud = RequestId, FechaSolicitud = DateTime.Now, FechaInicial = new DateTime(2024, 1, 1), FechaFinal = new DateTime(2024, 1, 31),
+                RFCSolicitante = "XAXX010101000", RFCReceptor = "XAXX010101000", TipoSolicitud = "CFDI", Padre = "0"
+            });
+            string today = DateTime.Today.ToString("yyyy-MM-dd");
+            SqlHelper.ExecuteNonQuery("INSERT INTO " + books.GetHeaderTableName("gMaestraSAT") + " (Num_Doc, UUIDSAT, OrigenSAT, TipoComprobanteSAT, RFCEmisorSAT, RFCReceptorSAT, FechaTimbradoSAT) " +
+                "VALUES (7, '" + PaymentUuid + "', 'Clientes', 'P', 'XAXX010101000', 'AAA010101AAA', '" + today + "')", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO " + books.GetHeaderTableName("ComplementosPagosPagoSAT") + " (Num_Doc, OperacionIdSAT, FechaPagoSAT, MontoSAT) VALUES (70, 7, '" + today + "', 1160)", cs);
+        }
+
+        /// <summary>Signs the administrator in from the configuration the program reads, as its start does.</summary>
+        public void SignIn()
+        {
+            Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(new[] { "admin", "admin", "ANDA" }, Db.Folder));
+        }
+
+        public void Dispose()
+        {
+            Db.Dispose();
+        }
+    }
+
+    /// <summary>The jobs of the windows of Ventanas.cs that list what Core's business classes answer.</summary>
+    public class WindowJobTests : IClassFixture<InstalledProgram>
+    {
+        private readonly InstalledProgram program;
+
+        public WindowJobTests(InstalledProgram program)
+        {
+            this.program = program;
+        }
+
+        /// <summary>
+        /// Runs the job with the windows it opens closed as they show, and gives back each window's class with the rows
+        /// of its grids.
+        /// </summary>
+        private static List<KeyValuePair<string, List<object>>> Run(Action job)
+        {
+            var shown = new List<KeyValuePair<string, List<object>>>();
+            using (var ticker = new Timer { Interval = 300 })
+            {
+                ticker.Tick += (s, e) =>
+                {
+                    foreach (Form dialog in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
+                    {
+                        var rows = new List<object>();
+                        foreach (GridControl grid in Grids(dialog))
+                        {
+                            var source = grid.DataSource is DataTable ? ((DataTable)grid.DataSource).DefaultView : grid.DataSource as IEnumerable;
+                            if (source != null) rows.AddRange(source.Cast<object>());
+                        }
+                        shown.Add(new KeyValuePair<string, List<object>>(dialog.GetType().FullName, rows));
+                        dialog.DialogResult = DialogResult.Cancel;
+                        dialog.Close();
+                    }
+                };
+                ticker.Start();
+                job();
+                Application.DoEvents();
+            }
+            return shown;
+        }
+
+        private static IEnumerable<GridControl> Grids(Control parent)
+        {
+            foreach (Control child in parent.Controls)
+            {
+                if (child is GridControl) yield return (GridControl)child;
+                foreach (GridControl grid in Grids(child)) yield return grid;
+            }
+        }
+
+        private static void Within(int seconds, Action job)
+        {
+            Exception failure = null;
+            var worker = new System.Threading.Thread(() => { try { job(); } catch (Exception ex) { failure = ex; } }) { IsBackground = true };
+            worker.SetApartmentState(System.Threading.ApartmentState.STA);
+            worker.Start();
+            Assert.True(worker.Join(TimeSpan.FromSeconds(seconds)), "The job did not end within " + seconds + " s.");
+            if (failure != null)
+                System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
+        }
+
+        private List<KeyValuePair<string, List<object>>> RunOption(string option, params string[] parameters)
+        {
+            program.SignIn();
+            var menuOption = new CLS_MenuOptions(option);
+            menuOption.ParameterList.AddRange(parameters);
+            return Run(menuOption.PerformOption);
+        }
+
+        [Fact]
+        public void RequestsHistoryAndMonitor_ListTheSavedRequest()
+        {
+            Within(120, () =>
+            {
+                // ANCQ: the history (xANC650010) of every request, with no error dialog before it
+                var history = RunOption("ANCQ");
+                Assert.Equal(new[] { "AuditaNET.Forms.SATWSProcess.xANC650010" }, history.Select(w => w.Key));
+                Assert.Equal(InstalledProgram.RequestId, ((CLS_SolicitudInfo02)Assert.Single(history[0].Value)).IdSolicitud);
+
+                // ANCN: the monitor of the pending requests, opened as the option opens it once it has its instance name
+                // (CLS_SATWSProcess.CreateTagForm asks Windows' user32 for a window of that title, which Mono lacks)
+                var monitor = Run(() => new AuditaNET.Forms.xANC350010 { LoadByUser = true, BusquedaCancelado = 1 }.ShowDialog());
+                Assert.Equal(new[] { "AuditaNET.Forms.xANC350010" }, monitor.Select(w => w.Key));
+                Assert.Equal(InstalledProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(monitor[0].Value)).IdSolicitud);
+            });
+        }
+
+        [Fact]
+        public void PaymentComplements_ListThePaymentsOfTheirOrigin()
+        {
+            Within(120, () =>
+            {
+                // ANDD C: the client's payment of this month
+                var clients = RunOption("ANDD", "C");
+                Assert.Equal(new[] { "AuditaNET.Forms.ERP.xERP130010" }, clients.Select(w => w.Key));
+                Assert.Equal(InstalledProgram.PaymentUuid, ((DataRowView)Assert.Single(clients[0].Value))["UUIDSAT"]);
+                // ANFF P: no supplier's payment
+                var suppliers = RunOption("ANFF", "P");
+                Assert.Equal(new[] { "AuditaNET.Forms.ERP.xERP130011" }, suppliers.Select(w => w.Key));
+                Assert.Empty(suppliers[0].Value);
+            });
+        }
+    }
+}
