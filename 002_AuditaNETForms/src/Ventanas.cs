@@ -169,13 +169,35 @@ namespace AuditaNET.Forms
         }
     }
 
-    /// <summary>The requests of one internal id of the SAT web service, with their date range.</summary>
+    /// <summary>
+    /// The SAT web-service requests of one internal id (the user request a request window split into several), with
+    /// their date range: those its caller counted, from the project's database in multi-company mode.
+    /// </summary>
     public class xANC700011 : eBookGeneralRibbonForm
     {
         public string idGenerico { get; set; }
         public DateTime fechaInicial { get; set; }
         public DateTime fechaFinal { get; set; }
         public int idProject { get; set; }
+
+        public xANC700011()
+        {
+            GridControl grid = DialogLayout.AddGrid(this);
+            Load += (s, e) =>
+            {
+                Text = string.Format("{0}: {1:d} - {2:d}", idGenerico, fechaInicial, fechaFinal);
+                try
+                {
+                    var requests = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_Solicitud_BAL(
+                        idProject > 0 ? LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_Solicitud_BAL.getConneccion(idProject) : string.Empty);
+                    grid.DataSource = requests.GetSolicitudesSATByIdInterno(idGenerico);
+                }
+                catch (Exception ex)
+                {
+                    MessageBox.Show(string.Format("xANC700011_Load: {0}", ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
+            };
+        }
     }
 
     /// <summary>Cancellation check of the SAT web service (ANBQWS).</summary>

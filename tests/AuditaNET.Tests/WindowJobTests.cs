@@ -22,6 +22,7 @@ namespace AuditaNET.Tests
     public sealed class InstalledProgram : IDisposable
     {
         public const string RequestId = "4e3a9c1b-1111-2222-3333-444455556666";
+        public const string UserRequestId = "U-1";
         public const string PaymentUuid = "11111111-2222-3333-4444-555555555555";
         public readonly ProgramDatabase Db = new ProgramDatabase();
 
@@ -41,7 +42,7 @@ namespace AuditaNET.Tests
             new CLS_Solicitud_BAL().Save(new CLS_SolicitudInfo
             {
                 IdSolicitud = RequestId, FechaSolicitud = DateTime.Now, FechaInicial = new DateTime(2024, 1, 1), FechaFinal = new DateTime(2024, 1, 31),
-                RFCSolicitante = "XAXX010101000", RFCReceptor = "XAXX010101000", TipoSolicitud = "CFDI", Padre = "0"
+                RFCSolicitante = "XAXX010101000", RFCReceptor = "XAXX010101000", TipoSolicitud = "CFDI", Padre = "0", IdSolicitudUsuario = UserRequestId
             });
             string today = DateTime.Today.ToString("yyyy-MM-dd");
             SqlHelper.ExecuteNonQuery("INSERT INTO " + books.GetHeaderTableName("gMaestraSAT") + " (Num_Doc, UUIDSAT, OrigenSAT, TipoComprobanteSAT, RFCEmisorSAT, RFCReceptorSAT, FechaTimbradoSAT) " +
@@ -145,6 +146,11 @@ namespace AuditaNET.Tests
                 var monitor = Run(() => new AuditaNET.Forms.xANC350010 { LoadByUser = true, BusquedaCancelado = 1 }.ShowDialog());
                 Assert.Equal(new[] { "AuditaNET.Forms.xANC350010" }, monitor.Select(w => w.Key));
                 Assert.Equal(InstalledProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(monitor[0].Value)).IdSolicitud);
+
+                // the requests of one internal id, as the manual import's window (xANC710010) opens them
+                var split = Run(() => new AuditaNET.Forms.xANC700011 { idGenerico = InstalledProgram.UserRequestId, fechaInicial = new DateTime(2024, 1, 1), fechaFinal = new DateTime(2024, 1, 31) }.ShowDialog());
+                Assert.Equal(new[] { "AuditaNET.Forms.xANC700011" }, split.Select(w => w.Key));
+                Assert.Equal(InstalledProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(split[0].Value)).IdSolicitud);
             });
         }
 
