@@ -84,10 +84,6 @@ CREATE TABLE tb_position_rights (
 )
 GO
 
--- CLS_PERMISOS reads the position's rights (GetAllPerms_, GetPermisosByPuestoAndSystem_) under this name.
-CREATE VIEW tb_rightsId_position_rights AS SELECT id_position, SISTEMAID, id_right, VALOR FROM tb_position_rights
-GO
-
 -- The systems whose rights the programs check (CoreFoundation's ABCP CLS_System: code, description,
 -- working folder).
 CREATE TABLE SISTEMA (
