@@ -387,7 +387,7 @@ namespace AuditaNET.Forms.ERP
     {
         public string Tipo { get; set; }
         public bool isAuto { get; set; }
-        public readonly GridControl PagosGridControl;
+        private readonly GridControl PagosGridControl;
         private readonly DateEdit FechaInicialDateEdit;
         private readonly DateEdit FechaFinalDateEdit;
 
