@@ -19,14 +19,14 @@ namespace AuditaNET.Tests
     /// VerifyAuditaNetPermissions), with what a try puts in: the company, a SAT web-service request and a client's
     /// payment CFDI of today with its payment, and the general configuration saved (the monitor reads its download frequency).
     /// </summary>
-    public sealed class InstalledProgram : IDisposable
+    public sealed class WindowJobProgram : IDisposable
     {
         public const string RequestId = "4e3a9c1b-1111-2222-3333-444455556666";
         public const string UserRequestId = "U-1";
         public const string PaymentUuid = "11111111-2222-3333-4444-555555555555";
         public readonly ProgramDatabase Db = new ProgramDatabase();
 
-        public InstalledProgram()
+        public WindowJobProgram()
         {
             SignIn();
             foreach (var book in new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ChkAuditaNET().GetDefaultBookStruct())
@@ -63,11 +63,11 @@ namespace AuditaNET.Tests
     }
 
     /// <summary>The jobs of the windows of Ventanas.cs that list what Core's business classes answer.</summary>
-    public class WindowJobTests : IClassFixture<InstalledProgram>
+    public class WindowJobTests : IClassFixture<WindowJobProgram>
     {
-        private readonly InstalledProgram program;
+        private readonly WindowJobProgram program;
 
-        public WindowJobTests(InstalledProgram program)
+        public WindowJobTests(WindowJobProgram program)
         {
             this.program = program;
         }
@@ -139,18 +139,18 @@ namespace AuditaNET.Tests
                 // ANCQ: the history (xANC650010) of every request, with no error dialog before it
                 var history = RunOption("ANCQ");
                 Assert.Equal(new[] { "AuditaNET.Forms.SATWSProcess.xANC650010" }, history.Select(w => w.Key));
-                Assert.Equal(InstalledProgram.RequestId, ((CLS_SolicitudInfo02)Assert.Single(history[0].Value)).IdSolicitud);
+                Assert.Equal(WindowJobProgram.RequestId, ((CLS_SolicitudInfo02)Assert.Single(history[0].Value)).IdSolicitud);
 
                 // ANCN: the monitor of the pending requests, opened as the option opens it once it has its instance name
                 // (CLS_SATWSProcess.CreateTagForm asks Windows' user32 for a window of that title, which Mono lacks)
                 var monitor = Run(() => new AuditaNET.Forms.xANC350010 { LoadByUser = true, BusquedaCancelado = 1 }.ShowDialog());
                 Assert.Equal(new[] { "AuditaNET.Forms.xANC350010" }, monitor.Select(w => w.Key));
-                Assert.Equal(InstalledProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(monitor[0].Value)).IdSolicitud);
+                Assert.Equal(WindowJobProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(monitor[0].Value)).IdSolicitud);
 
                 // the requests of one internal id, as the manual import's window (xANC710010) opens them
-                var split = Run(() => new AuditaNET.Forms.xANC700011 { idGenerico = InstalledProgram.UserRequestId, fechaInicial = new DateTime(2024, 1, 1), fechaFinal = new DateTime(2024, 1, 31) }.ShowDialog());
+                var split = Run(() => new AuditaNET.Forms.xANC700011 { idGenerico = WindowJobProgram.UserRequestId, fechaInicial = new DateTime(2024, 1, 1), fechaFinal = new DateTime(2024, 1, 31) }.ShowDialog());
                 Assert.Equal(new[] { "AuditaNET.Forms.xANC700011" }, split.Select(w => w.Key));
-                Assert.Equal(InstalledProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(split[0].Value)).IdSolicitud);
+                Assert.Equal(WindowJobProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(split[0].Value)).IdSolicitud);
             });
         }
 
@@ -162,7 +162,7 @@ namespace AuditaNET.Tests
                 // ANDD C: the client's payment of this month
                 var clients = RunOption("ANDD", "C");
                 Assert.Equal(new[] { "AuditaNET.Forms.ERP.xERP130010" }, clients.Select(w => w.Key));
-                Assert.Equal(InstalledProgram.PaymentUuid, ((DataRowView)Assert.Single(clients[0].Value))["UUIDSAT"]);
+                Assert.Equal(WindowJobProgram.PaymentUuid, ((DataRowView)Assert.Single(clients[0].Value))["UUIDSAT"]);
                 // ANFF P: no supplier's payment
                 var suppliers = RunOption("ANFF", "P");
                 Assert.Equal(new[] { "AuditaNET.Forms.ERP.xERP130011" }, suppliers.Select(w => w.Key));
