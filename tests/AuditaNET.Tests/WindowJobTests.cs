@@ -147,7 +147,7 @@ namespace AuditaNET.Tests
                 Assert.Equal(new[] { "AuditaNET.Forms.xANC350010" }, monitor.Select(w => w.Key));
                 Assert.Equal(WindowJobProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(monitor[0].Value)).IdSolicitud);
 
-                // the requests of one internal id, as the manual import's window (xANC710010) opens them
+                // the requests of one internal id, as the download requests' window (SATWSProcess.xANC710010) opens them
                 var split = Run(() => new AuditaNET.Forms.xANC700011 { idGenerico = WindowJobProgram.UserRequestId, fechaInicial = new DateTime(2024, 1, 1), fechaFinal = new DateTime(2024, 1, 31) }.ShowDialog());
                 Assert.Equal(new[] { "AuditaNET.Forms.xANC700011" }, split.Select(w => w.Key));
                 Assert.Equal(WindowJobProgram.RequestId, ((CLS_SolicitudInfo)Assert.Single(split[0].Value)).IdSolicitud);
