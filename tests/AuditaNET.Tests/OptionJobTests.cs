@@ -16,7 +16,7 @@ namespace AuditaNET.Tests
     /// The program's configuration and databases with AuditaNET's books made as its installer makes them (ChkAuditaNET's
     /// book pass through CLS_Book, and the payments' extra fields), the company's data, and the administrator signed in.
     /// </summary>
-    public sealed class InstalledProgram : IDisposable
+    public class InstalledProgram : IDisposable
     {
         public const string Rfc = "XAXX010101000";
         public ProgramDatabase Db { get; } = new ProgramDatabase();

@@ -15,50 +15,29 @@ using Xunit;
 namespace AuditaNET.Tests
 {
     /// <summary>
-    /// The program's database after its installer's books and rights (ChkAuditaNET's book pass and
-    /// VerifyAuditaNetPermissions), with what a try puts in: the company, a SAT web-service request and a client's
-    /// payment CFDI of today with its payment, and the general configuration saved (the monitor reads its download frequency).
+    /// The installed program (its installer's book pass) with the AuditaNET rights and what a try puts in: a SAT
+    /// web-service request and a client's payment CFDI of today with its payment, and the general configuration saved
+    /// (the monitor reads its download frequency).
     /// </summary>
-    public sealed class WindowJobProgram : IDisposable
+    public sealed class WindowJobProgram : InstalledProgram
     {
         public const string RequestId = "4e3a9c1b-1111-2222-3333-444455556666";
         public const string UserRequestId = "U-1";
         public const string PaymentUuid = "11111111-2222-3333-4444-555555555555";
-        public readonly ProgramDatabase Db = new ProgramDatabase();
 
         public WindowJobProgram()
         {
-            SignIn();
-            foreach (var book in new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ChkAuditaNET().GetDefaultBookStruct())
-            {
-                bool made = false;
-                if (book != null) new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(book, ref made);
-            }
             new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyAuditaNetPermissions();
-            string cs = GLOBAL.CONFIG.SystemConnectionString;
-            var books = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA();
-            SqlHelper.ExecuteNonQuery("INSERT INTO " + books.GetHeaderTableName("eFact_CompanyInfo") + " (Num_Doc, registeredCode, registeredName) VALUES (1, 'XAXX010101000', 'Empresa')", cs);
             new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().Save(new SATProcessCore.EntityObjects.CLS_GeneralConfig_Info { OutputPath = "" });
             new CLS_Solicitud_BAL().Save(new CLS_SolicitudInfo
             {
                 IdSolicitud = RequestId, FechaSolicitud = DateTime.Now, FechaInicial = new DateTime(2024, 1, 1), FechaFinal = new DateTime(2024, 1, 31),
-                RFCSolicitante = "XAXX010101000", RFCReceptor = "XAXX010101000", TipoSolicitud = "CFDI", Padre = "0", IdSolicitudUsuario = UserRequestId
+                RFCSolicitante = Rfc, RFCReceptor = Rfc, TipoSolicitud = "CFDI", Padre = "0", IdSolicitudUsuario = UserRequestId
             });
             string today = DateTime.Today.ToString("yyyy-MM-dd");
-            SqlHelper.ExecuteNonQuery("INSERT INTO " + books.GetHeaderTableName("gMaestraSAT") + " (Num_Doc, UUIDSAT, OrigenSAT, TipoComprobanteSAT, RFCEmisorSAT, RFCReceptorSAT, FechaTimbradoSAT) " +
-                "VALUES (7, '" + PaymentUuid + "', 'Clientes', 'P', 'XAXX010101000', 'AAA010101AAA', '" + today + "')", cs);
-            SqlHelper.ExecuteNonQuery("INSERT INTO " + books.GetHeaderTableName("ComplementosPagosPagoSAT") + " (Num_Doc, OperacionIdSAT, FechaPagoSAT, MontoSAT) VALUES (70, 7, '" + today + "', 1160)", cs);
-        }
-
-        /// <summary>Signs the administrator in from the configuration the program reads, as its start does.</summary>
-        public void SignIn()
-        {
-            Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(new[] { "admin", "admin", "ANDA" }, Db.Folder));
-        }
-
-        public void Dispose()
-        {
-            Db.Dispose();
+            Sql("INSERT INTO " + Table("gMaestraSAT") + " (Num_Doc, UUIDSAT, OrigenSAT, TipoComprobanteSAT, RFCEmisorSAT, RFCReceptorSAT, FechaTimbradoSAT) " +
+                "VALUES (7, '" + PaymentUuid + "', 'Clientes', 'P', '" + Rfc + "', 'AAA010101AAA', '" + today + "')");
+            Sql("INSERT INTO " + Table("ComplementosPagosPagoSAT") + " (Num_Doc, OperacionIdSAT, FechaPagoSAT, MontoSAT) VALUES (70, 7, '" + today + "', 1160)");
         }
     }
 
