@@ -100,14 +100,27 @@ namespace AuditaNET.Tests
             Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(new[] { "admin", "admin", "ANDA" }, db.Folder));
         }
 
-        /// <summary>Runs the test's job on a thread of its own and fails it when it has not ended within the time given (a window left waiting under Mono).</summary>
+        /// <summary>
+        /// The jobs' one STA thread, kept for the whole run: Mono's Windows Forms posts every window's callbacks
+        /// (WindowsFormsSynchronizationContext, as CLS_BackgroundCallBack's) through a control of the first thread that
+        /// made a control, so a window on a later thread never got its background work's results once that thread had ended.
+        /// </summary>
+        private static readonly System.Collections.Concurrent.BlockingCollection<Action> Jobs = new System.Collections.Concurrent.BlockingCollection<Action>();
+
+        static AuditaNETTests()
+        {
+            var worker = new System.Threading.Thread(() => { foreach (var job in Jobs.GetConsumingEnumerable()) job(); }) { IsBackground = true };
+            worker.SetApartmentState(System.Threading.ApartmentState.STA);
+            worker.Start();
+        }
+
+        /// <summary>Runs the test's job on the jobs' thread and fails it when it has not ended within the time given (a window left waiting under Mono).</summary>
         internal static void Within(int seconds, Action job)
         {
             Exception failure = null;
-            var worker = new System.Threading.Thread(() => { try { job(); } catch (Exception ex) { failure = ex; } }) { IsBackground = true };
-            worker.SetApartmentState(System.Threading.ApartmentState.STA);
-            worker.Start();
-            Assert.True(worker.Join(TimeSpan.FromSeconds(seconds)), "The job did not end within " + seconds + " s.");
+            var done = new System.Threading.ManualResetEvent(false);
+            Jobs.Add(() => { try { job(); } catch (Exception ex) { failure = ex; } done.Set(); });
+            Assert.True(done.WaitOne(TimeSpan.FromSeconds(seconds)), "The job did not end within " + seconds + " s.");
             if (failure != null)
                 System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
         }

@@ -70,11 +70,10 @@ namespace AuditaNET.Tests
             this.program = program;
         }
 
-        /// <summary>Runs the job on an STA thread of its own, answering Yes to its question and closing its messages.</summary>
+        /// <summary>Runs the job on the jobs' STA thread (AuditaNETTests.Within), answering Yes to its question and closing its messages.</summary>
         private static void Within(int seconds, Action job)
         {
-            Exception failure = null;
-            var worker = new System.Threading.Thread(() =>
+            AuditaNETTests.Within(seconds, () =>
             {
                 var ticker = new Timer { Interval = 200 };
                 ticker.Tick += (s, e) =>
@@ -86,14 +85,8 @@ namespace AuditaNET.Tests
                     }
                 };
                 ticker.Start();
-                try { job(); } catch (Exception ex) { failure = ex; }
-                ticker.Stop();
-            }) { IsBackground = true };
-            worker.SetApartmentState(System.Threading.ApartmentState.STA);
-            worker.Start();
-            Assert.True(worker.Join(TimeSpan.FromSeconds(seconds)), "The job did not end within " + seconds + " s.");
-            if (failure != null)
-                System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
+                try { job(); } finally { ticker.Stop(); }
+            });
         }
 
         [Fact]
