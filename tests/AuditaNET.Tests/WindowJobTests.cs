@@ -91,17 +91,6 @@ namespace AuditaNET.Tests
             }
         }
 
-        private static void Within(int seconds, Action job)
-        {
-            Exception failure = null;
-            var worker = new System.Threading.Thread(() => { try { job(); } catch (Exception ex) { failure = ex; } }) { IsBackground = true };
-            worker.SetApartmentState(System.Threading.ApartmentState.STA);
-            worker.Start();
-            Assert.True(worker.Join(TimeSpan.FromSeconds(seconds)), "The job did not end within " + seconds + " s.");
-            if (failure != null)
-                System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
-        }
-
         private List<KeyValuePair<string, List<object>>> RunOption(string option, params string[] parameters)
         {
             program.SignIn();
@@ -113,7 +102,7 @@ namespace AuditaNET.Tests
         [Fact]
         public void RequestsHistoryAndMonitor_ListTheSavedRequest()
         {
-            Within(120, () =>
+            AuditaNETTests.Within(120, () =>
             {
                 // ANCQ: the history (xANC650010) of every request, with no error dialog before it
                 var history = RunOption("ANCQ");
@@ -136,7 +125,7 @@ namespace AuditaNET.Tests
         [Fact]
         public void PaymentComplements_ListThePaymentsOfTheirOrigin()
         {
-            Within(120, () =>
+            AuditaNETTests.Within(120, () =>
             {
                 // ANDD C: the client's payment of this month
                 var clients = RunOption("ANDD", "C");
