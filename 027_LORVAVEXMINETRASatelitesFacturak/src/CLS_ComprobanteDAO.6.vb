@@ -29,7 +29,7 @@ Partial Public Class CLS_ComprobanteDAO
                 .OriginalString = Row(_CLS_ComprobanteInfo.k_OriginalString).ToString
                 .DigitalSeal = Row(_CLS_ComprobanteInfo.k_DigitalSeal).ToString
                 .CFDXML = Row(_CLS_ComprobanteInfo.k_CFDXML).ToString.Trim
-                If .CFDXML.StartsWith(ChrW(65279)) Then
+                If .CFDXML.StartsWith(ChrW(65279), StringComparison.Ordinal) Then
                     .CFDXML = .CFDXML.Remove(0, 1)
                 End If
                 .InvoiceDate = CDate(Row(_CLS_ComprobanteInfo.k_InvoiceDate))

@@ -11,6 +11,7 @@ Public NotInheritable Class DialogCloser
     Private ReadOnly Ticker As New Windows.Forms.Timer() With {.Interval = 100}
     Public ReadOnly Texts As New List(Of String)
     Public ReadOnly Windows As New List(Of String)
+    Public ReadOnly Contents As New List(Of String)
 
     Public Sub New()
         AddHandler Ticker.Tick, AddressOf CloseDialogs
@@ -23,6 +24,8 @@ Public NotInheritable Class DialogCloser
             Dim TextField As FieldInfo = Dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Texts.Add(If(TextField IsNot Nothing, CStr(TextField.GetValue(Dialog)), Dialog.Text))
             Windows.Add(Dialog.GetType().Name)
+            ' What its text boxes show, such as a viewer's document.
+            Contents.AddRange(Dialog.Controls.OfType(Of TextBoxBase)().Select(Function(Box) Box.Text))
             Dialog.DialogResult = DialogResult.Cancel
             Dialog.Close()
         Next

@@ -58,6 +58,8 @@ Public Class ProgramTests
             MOD_General.VerXMLFact("0C8E2F4A-7B1D-4C5E-9A3F-6D2B8E1C4F70")
             ' The viewer of the CFDI, titled with its series and folio, and no "No existe el comprobante".
             Assert.Equal({"R17"}, Closer.Texts)
+            ' The saved XML, character for character.
+            Assert.Equal({"<cfdi:Comprobante Serie=""R"" Folio=""17"" />"}, Closer.Contents)
         End Using
     End Sub
 
