@@ -40,6 +40,7 @@ Public Class ProgramTests
         Dim Program As String = New Uri(GetType(MainRibbonForm).Assembly.CodeBase).LocalPath
         Dim WorkFolder As String = Path.Combine(Path.GetTempPath(), "efacturas-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(WorkFolder)
+        Dim Pending As String() = {"5FB2822E-396D-4725-8521-CDC4BDD20CCF", "8A41C0D7-2E6B-4F93-B15C-7D0E9F3A6B24"}
         Using Mail As New SmtpReceiver()
             Using StandIn As New SqlServerStandIn()
                 ' The folder is named as the program names it (StartupPath & "\"), so that both find the same file.
@@ -50,12 +51,14 @@ Public Class ProgramTests
                 Call New CompanyBook().ExecuteAssemblyBookStructure()
                 Dim Company As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(Books.DefaultBooks.CLS_CompaniaBAL.BookName)
                 LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), StandIn.ConnectionString("System"))
-                ' A received CFD pending to be told to its supplier: active, without errors, its XML filed and no PDF.
-                LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_ReceivedComprobanteDAO.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
-                    New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("UUID", "5FB2822E-396D-4725-8521-CDC4BDD20CCF"),
-                    New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Status", "A"),
-                    New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FechaAlta", Now)}, Nothing, StandIn.ConnectionString("System"))
-                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("INSERT INTO Archivo_CFD (Tabla, Proceso, UUID) VALUES ('eFact_ReceivedCFD_Header', 'XML', '5FB2822E-396D-4725-8521-CDC4BDD20CCF')", StandIn.ConnectionString("System"))
+                ' Two received CFDs pending to be told to their supplier: active, without errors, their XML filed and no PDF.
+                For Each UUID As String In Pending
+                    LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_ReceivedComprobanteDAO.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+                        New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("UUID", UUID),
+                        New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Status", "A"),
+                        New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("FechaAlta", Now)}, Nothing, StandIn.ConnectionString("System"))
+                Next
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("INSERT INTO Archivo_CFD (Tabla, Proceso, UUID) VALUES ('eFact_ReceivedCFD_Header', 'XML', '5FB2822E-396D-4725-8521-CDC4BDD20CCF'), ('eFact_ReceivedCFD_Header', 'XML', '8A41C0D7-2E6B-4F93-B15C-7D0E9F3A6B24')", StandIn.ConnectionString("System"))
                 ' The mail server (the test's, on its port) and the administrator the report goes to, in the client configuration.
                 LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("UPDATE dbCONFIG99 SET SmtpServer = '127.0.0.1', SmtpPort = {0}, SmtpLogin = 'facturas@example.com', SmtpPass = 'x', AdministratorEmail = 'admin@example.com'", Mail.Port), StandIn.ConnectionString("Estuder"))
                 ' OPC133: the pending received CFDs are looked for and their report mailed to the administrator; the run ends in the log.
@@ -70,6 +73,13 @@ Public Class ProgramTests
             Directory.Delete(WorkFolder, True)
             Assert.Contains("comprobantes por correo terminada y con envios por correo", Log)
             Assert.Contains(Mail.Messages, Function(Message) Message.Contains("admin@example.com"))
+            ' The mail carries the workbook (base64 after its part's headers), and the workbook names the pending CFDs.
+            Dim Attached As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(Mail.Messages.Single(), "filename=\S+\.xlsx\s*\n\s*\n(?<Workbook>[A-Za-z0-9+/=\s]+)")
+            Assert.True(Attached.Success, "the mail carries no workbook")
+            Using Report As New ClosedXML.Excel.XLWorkbook(New MemoryStream(Convert.FromBase64String(Attached.Groups("Workbook").Value)))
+                Dim Cells As String() = Report.Worksheets.SelectMany(Function(Sheet) Sheet.CellsUsed()).Select(Function(Cell) Cell.GetString()).ToArray()
+                Assert.All(Pending, Sub(UUID) Assert.Contains(UUID, Cells))
+            End Using
         End Using
     End Sub
 

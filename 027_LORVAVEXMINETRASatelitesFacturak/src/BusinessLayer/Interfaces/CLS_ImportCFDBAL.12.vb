@@ -449,7 +449,7 @@ Namespace BusinessLayer.Interfaces
                         If Not System.IO.Directory.Exists(ExcelFilePath) Then System.IO.Directory.CreateDirectory(ExcelFilePath)
                         ' The timestamp only goes down to the minute, so two runs in the same
                         ' minute produce the same file name.
-                        ExcelFilePath = System.IO.Path.Combine(ExcelFilePath, String.Format("CFDsPendientesPorEnviarAlProveedor_{0}.xls", Now.ToString("yyMMdd_HHmm")))
+                        ExcelFilePath = System.IO.Path.Combine(ExcelFilePath, String.Format("CFDsPendientesPorEnviarAlProveedor_{0}.xlsx", Now.ToString("yyMMdd_HHmm")))
 
                         CLS_Excel.Save2ExcelFile(Data, System.IO.Path.GetDirectoryName(ExcelFilePath), System.IO.Path.GetFileNameWithoutExtension(ExcelFilePath))
                     End If
