@@ -764,3 +764,16 @@ CREATE TABLE [cf_tb_fields] (
     [Id_Book] NVARCHAR(255) NULL
 )
 GO
+
+-- The e-mail templates' system book EmailTemplate_Sist (CoreFoundation's CLS_EmailTemplate, read by name by the
+-- satellites' notifications and windows), which no installer makes: its header table as the book's data class makes
+-- it, the fixed columns and the template's; SATProcess's installer widens Body to NVARCHAR(MAX).
+CREATE TABLE [EmailTemplate_Sist] (
+    [CVE_ENC] INT NULL, [CVE_BLOQ] INT NULL, [Num_Doc] INT NOT NULL PRIMARY KEY, [FHA_ALTA] DATETIME NULL, [FHA_CAMBIO] DATETIME NULL,
+    [USUARIO] NVARCHAR(50) NULL, [ULTIMOUSR] NVARCHAR(50) NULL, [ACTUALIZADO] BIT NULL, [NUMDOCPADRE] INT NULL, [BLQPADRE] INT NULL,
+    [CONT_ENC] INT NULL, [Dato_Id] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, [Id] AS ([Num_Doc]),
+    [EmailTemplate_Sist_Id] AS ([Num_Doc]), [Doc_Cve_Doc] AS ([Num_Doc]), [Bok_Cve_Bol] AS ([CVE_BLOQ]),
+    [Name] NVARCHAR(4000) NULL, [EmailSender] NVARCHAR(4000) NULL, [DisplayName] NVARCHAR(4000) NULL, [Subject] NVARCHAR(4000) NULL,
+    [Body] NVARCHAR(4000) NULL, [ProgramSec] NVARCHAR(4000) NULL, [IdSec] INT NULL, [SendViaWebService] BIT NULL
+)
+GO

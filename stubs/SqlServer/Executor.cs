@@ -1,7 +1,7 @@
 // Stand-in for SQL Server: runs parsed T-SQL statements. Control flow, variables and stored
 // procedures are run here; every query is rewritten for SQLite and run there, with the variables
 // bound as SQLite parameters, and its rows are typed from the columns' declared types. ALTER TABLE
-// ... ALTER COLUMN only checks that the column exists. A table-valued parameter is a temporary table of its
+// ... ALTER COLUMN changes only the column's declared type. A table-valued parameter is a temporary table of its
 // type's columns, which the procedure's body reads under the parameter's name.
 using System.Globalization;
 using Microsoft.Data.Sqlite;
@@ -405,16 +405,49 @@ sealed class Executor
         if (alter > 0 && alter + 2 < t.Count && t[alter + 1].Is("COLUMN"))
         {
             // ALTER COLUMN c <type> [COLLATE x] [NULL | NOT NULL]: SQLite's columns take any length and the
-            // collation is chosen per comparison, so the column stays as it was created; it must exist.
+            // collation is chosen per comparison, so the column keeps its values, collation and nullability; it
+            // must exist, and its declared type (which INFORMATION_SCHEMA answers from) becomes the new one.
             var column = new List<Tok> { new(TK.Word, "SELECT"), t[alter + 2], new(TK.Word, "FROM") }.Concat(t.GetRange(2, alter - 2));
             using var check = Command(column.Append(new Tok(TK.Word, "WHERE")).Append(new Tok(TK.Num, "0")).ToList(), vars);
             check.ExecuteNonQuery();
+            AlterColumnType(t[alter - 1].Text, t[alter + 2].Text, t.GetRange(alter + 3, t.Count - alter - 3));
             return;
         }
         if (first.Is("CREATE") && (t.Any(x => x.Is("INDEX"))))
             t = t.Where(x => !x.Is("CLUSTERED") && !x.Is("NONCLUSTERED")).ToList();
         Query(t, vars, first.Text.ToUpperInvariant());
         if (first.Is("CREATE") && second.Is("VIEW")) UpdatableView(t);
+    }
+
+    /// <summary>
+    /// Writes the column's new type (as CREATE TABLE keeps it: no (MAX)) into the table's definition in the
+    /// current database, as SQLite's ALTER TABLE documentation does for changes that leave the stored rows alone.
+    /// </summary>
+    void AlterColumnType(string table, string column, List<Tok> type)
+    {
+        using var cmd = _s.Connection.CreateCommand();
+        cmd.CommandText = "SELECT sql FROM main.sqlite_master WHERE type = 'table' AND name = @t COLLATE NOCASE";
+        cmd.Parameters.AddWithValue("@t", table);
+        if (cmd.ExecuteScalar() is not string sql) return;
+        var toks = TSqlLexer.Lex(sql);
+        int open = toks.FindIndex(x => x.IsOp("("));
+        var def = SqliteRewriter.Split(toks, open + 1, SqliteRewriter.Match(toks, open)).FirstOrDefault(d => d.Count > 0 && d[0].Text.Equals(column, StringComparison.OrdinalIgnoreCase));
+        if (def == null) return;
+        int from = toks.IndexOf(def[0]) + 1, to = TypeEnd(toks, from);
+        string text = Tok.Join(type.Take(TypeEnd(type, 0)));
+        cmd.CommandText = "PRAGMA schema_version";
+        long version = (long)cmd.ExecuteScalar();
+        cmd.CommandText = "PRAGMA writable_schema = ON; UPDATE main.sqlite_master SET sql = @sql WHERE type = 'table' AND name = @t COLLATE NOCASE; " +
+                          $"PRAGMA schema_version = {version + 1}; PRAGMA writable_schema = OFF";
+        cmd.Parameters.AddWithValue("@sql", sql[..toks[from].Pos] + System.Text.RegularExpressions.Regex.Replace(text, @"\(\s*MAX\s*\)", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase) + " " + sql[toks[to].Pos..]);
+        cmd.ExecuteNonQuery();
+    }
+
+    /// <summary>The token after a column's type (its words, then an optional (n[,m]) or (MAX)) that starts at i.</summary>
+    static int TypeEnd(List<Tok> t, int i)
+    {
+        while (i < t.Count && t[i].IsName && !SqliteRewriter.IsColumnKeyword(t[i])) i++;
+        return i < t.Count && t[i].IsOp("(") ? SqliteRewriter.Match(t, i) + 1 : i;
     }
 
     /// <summary>

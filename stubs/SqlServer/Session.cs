@@ -101,6 +101,7 @@ sealed class Session : IDisposable
             var name = Path.GetFileNameWithoutExtension(f);
             if (!name.Equals(Database, StringComparison.OrdinalIgnoreCase)) Attach(name);
         }
+        // A (MAX) column, kept without its length, answers CHARACTER_MAXIMUM_LENGTH -1 as SQL Server's does.
         NonQuery($@"CREATE TEMP VIEW sysobjects AS
   SELECT rowid AS id, name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS xtype,
          CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' WHEN 'trigger' THEN 'TR' ELSE 'K' END AS type, 1 AS uid
@@ -129,7 +130,8 @@ CREATE TEMP VIEW information_schema_columns AS
   SELECT '{Database}' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION,
          lower(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END) AS DATA_TYPE,
          CASE WHEN p.""notnull"" THEN 'NO' ELSE 'YES' END AS IS_NULLABLE, p.dflt_value AS COLUMN_DEFAULT,
-         CASE WHEN instr(p.type, '(') > 0 THEN CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) END AS CHARACTER_MAXIMUM_LENGTH
+         CASE WHEN instr(p.type, '(') > 0 THEN CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER)
+              WHEN upper(p.type) IN ('NVARCHAR', 'VARCHAR', 'VARBINARY') THEN -1 END AS CHARACTER_MAXIMUM_LENGTH
   FROM main.sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type IN ('table','view') AND m.name <> '{ProcTable}';
 CREATE TEMP VIEW information_schema_routines AS
   SELECT '{Database}' AS ROUTINE_CATALOG, 'dbo' AS ROUTINE_SCHEMA, name AS ROUTINE_NAME, name AS SPECIFIC_NAME, 'PROCEDURE' AS ROUTINE_TYPE, body AS ROUTINE_DEFINITION FROM main.{ProcTable};

@@ -257,7 +257,7 @@ sealed class SqliteRewriter
         return o;
     }
 
-    static bool IsColumnKeyword(Tok t) =>
+    internal static bool IsColumnKeyword(Tok t) =>
         t.Is("NOT") || t.Is("NULL") || t.Is("IDENTITY") || t.Is("PRIMARY") || t.Is("DEFAULT") || t.Is("CONSTRAINT")
         || t.Is("UNIQUE") || t.Is("REFERENCES") || t.Is("CHECK") || t.Is("COLLATE") || t.Is("CLUSTERED") || t.Is("NONCLUSTERED")
         || t.Is("FOREIGN") || t.Is("ROWGUIDCOL");

@@ -116,5 +116,10 @@ Public Class CLS_EmailTemplateInfo
     Public Property FilesPath As List(Of String)
 
     Public Property Destinatarios As List(Of String)
+
+    ''' <summary>The book's column of a property stored under another name (AuditaNET's templates list reads SendViaWebService).</summary>
+    Public Class FieldName
+        Public Const SendViaMinetraWebService As String = "SendViaWebService"
+    End Class
 End Class
 End Namespace
