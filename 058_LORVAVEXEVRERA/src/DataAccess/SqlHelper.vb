@@ -145,9 +145,9 @@ Public Class SqlHelper
                     ' With shared connections set but none matching, nothing runs and the function
                     ' returns Nothing instead of an empty table.
                     If Conn IsNot Nothing Then
-                        ' On this path Parameters and CommandTimeout are not passed on. The
-                        ' command uses the connection's connect timeout instead.
-                        Dim dtResult As DataTable = ExecuteDatatable(SelectStatement, Conn.Item1, Conn.Item2)
+                        ' On this path CommandTimeout is not passed on. The command uses the
+                        ' connection's connect timeout instead.
+                        Dim dtResult As DataTable = ExecuteDatatable(SelectStatement, Conn.Item1, Conn.Item2, Parameters)
                         Return dtResult
                     End If
                 Else
@@ -203,13 +203,14 @@ Public Class SqlHelper
 
     'Los registros son leidos con la misma conexion que se utilizo para el Update o Insert 
 
-    Public Shared Function ExecuteDatatable(ByVal SelectStatement As String, ByVal Connection As SqlConnection, ByVal Transaction As SqlTransaction) As DataTable
+    Public Shared Function ExecuteDatatable(ByVal SelectStatement As String, ByVal Connection As SqlConnection, ByVal Transaction As SqlTransaction, Optional ByVal Parameters As Hashtable = Nothing) As DataTable
 
         Try
 
             If Not String.IsNullOrEmpty(SelectStatement) AndAlso Not String.IsNullOrEmpty(Connection.ConnectionString) Then
                 Dim dt As New DataTable()
                 Dim oCmd As SqlCommand = New SqlCommand(SelectStatement, Connection, Transaction)
+                AddParametersToCommand(oCmd, Parameters)
                 ' The connection's connect timeout becomes the command timeout: 15 seconds unless
                 ' the connection string sets another value.
                 oCmd.CommandTimeout = Connection.ConnectionTimeout
