@@ -30,7 +30,7 @@ namespace SATProcessCore.Tests
         private int Count(string sql, string database) => Convert.ToInt32(ProjectDb.Run(_project.Sql.ConnectionString(database), sql));
 
         private string State() => string.Join("|",
-            Count("SELECT COUNT(*) FROM EmailTemplate_Sist", "System"), Count("SELECT COUNT(*) FROM Notificaciones", "System"),
+            Count("SELECT COUNT(*) FROM EmailTemplate_Sist", "System"), Count("SELECT COUNT(*) FROM Notificaciones", "System"), Count("SELECT COUNT(*) FROM DocumentType", "System"),
             Count("SELECT COUNT(*) FROM DBNIVMEN00", "Estuder"), Count("SELECT COUNT(*) FROM DBDBFILE01", "Estuder"), Count("SELECT COUNT(*) FROM RIBBON_CONFIG", "Estuder"));
 
         [Fact]
@@ -41,6 +41,8 @@ namespace SATProcessCore.Tests
                 new ChkSATProcess().ExecuteAssemblyBookStructure();
                 string first = State();
 
+                // The notifications' templates are written through CoreFoundation's book into the table the installer widens.
+                Assert.Equal(1, Count("SELECT COUNT(*) FROM EmailTemplate_Sist WHERE Name = 'SATPROCESS_RESOURCES_VERIFICATION'", "System"));
                 Assert.Equal("nvarchar", ProjectDb.Run(_project.System, "SELECT DATA_TYPE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = 'EmailTemplate_Sist' AND COLUMN_NAME = 'Body' AND CHARACTER_MAXIMUM_LENGTH = -1"));
                 foreach (string option in new[] { "INSTALL", "ANSH", "ANSI", "ANRQ", "CHK" })
                     Assert.Equal(1, Count("SELECT COUNT(*) FROM DBDBFILE01 WHERE ProgramCode = 'SATProcess' AND Param01 = '&USR &PASS " + option + "'", "Estuder"));
