@@ -65,6 +65,60 @@ Public Class ProgramTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub The_requests_window_answers_a_pending_request_and_mails_its_summary()
+        Using Mail As New SmtpReceiver(), StandIn As New SqlServerStandIn(), Licence As New LicenseServiceStandIn()
+            Try
+                CancellationTests.CheckProject(StandIn)
+                CancellationTests.Install()
+                Dim Company As String = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName)
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", Company), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("UPDATE dbCONFIG99 SET SmtpServer = '127.0.0.1', SmtpPort = {0}, SmtpLogin = 'facturas@example.com', SmtpPass = 'x'", Mail.Port), StandIn.ConnectionString("Estuder"))
+                ' A supplier's request to cancel an invoice of the company, in process.
+                Dim Requests As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_FacturasCancelacion_BAL()
+                Dim Uuid As String = Guid.NewGuid().ToString()
+                Requests.Save(New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info With {
+                    .Tipo = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor,
+                    .UUID = Uuid, .RFCEmisor = "XAXX010101000", .RFCReceptor = "AAA010101AAA", .EmisorRazonSocial = "Proveedor", .ReceptorRazonSocial = "Empresa",
+                    .Total = 116, .FechaEmision = Now.AddDays(-3), .FechaSolicitud = Now.AddDays(-2),
+                    .EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso})
+                Using Closer As New DialogCloser(), Window As New LORVAVEX.MINETRA.CancellationRequestsForm With {.SelectedUuids = New List(Of String) From {Uuid}}
+                    Window.Show()
+                    Dim Listed As DataTable = Nothing
+                    Dim Deadline As Date = Now.AddSeconds(60)
+                    Do While Listed Is Nothing AndAlso Closer.Texts.Count = 0 AndAlso Now < Deadline
+                        Application.DoEvents()
+                        Listed = TryCast(FindGrid(Window).DataSource, DataTable)
+                    Loop
+                    Assert.Empty(Closer.Texts)
+                    Assert.Equal(Uuid, CStr(Assert.Single(Listed.Rows.Cast(Of DataRow)())("UUID")))
+                    ' The reason and the supplier's address, given for every row, and the answer (a rejection).
+                    Dim Member = Function(Name As String) Window.GetType().GetProperty(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Window)
+                    DirectCast(Member("FilterTextEdit"), Control).Text = "No se recibió el pago"
+                    DirectCast(Member("EmailTextEdit"), Control).Text = "proveedor@example.com"
+                    DirectCast(Member("ApplyButton"), Button).PerformClick()
+                    DirectCast(Member("RunButtonItem"), DevExpress.XtraBars.BarItem).PerformClick()
+                    ' The job ends telling the user so.
+                    Deadline = Now.AddSeconds(60)
+                    Do While Closer.Texts.Count = 0 AndAlso Now < Deadline
+                        Application.DoEvents()
+                    Loop
+                    Assert.Equal({"Fin del proceso de cancelaciones"}, Closer.Texts)
+                    Assert.Equal("Se actualizó el estatus de la solicitud", Convert.ToString(Listed.Rows(0)("Resultado")))
+                    Dim Sent As String = Nothing
+                    Assert.True(Mail.Messages.TryPeek(Sent))
+                    Assert.Equal(LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.RechazoCancelacion, Requests.GetCancelacionInfo(Uuid).EstatusCancelacion)
+                    Assert.Contains("proveedor@example.com", Sent)
+                    ' The summary of the answered row (its text in base64).
+                    Assert.Contains(Uuid, Text.Encoding.UTF8.GetString(Convert.FromBase64String(Sent.Substring(Sent.IndexOf("base64") + 6))))
+                End Using
+            Finally
+                LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
+                LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
+            End Try
+        End Using
+    End Sub
+
     Private Shared Function FindGrid(ByVal Parent As Control) As DevExpress.XtraGrid.GridControl
         For Each Child As Control In Parent.Controls
             Dim Grid As DevExpress.XtraGrid.GridControl = If(TryCast(Child, DevExpress.XtraGrid.GridControl), FindGrid(Child))

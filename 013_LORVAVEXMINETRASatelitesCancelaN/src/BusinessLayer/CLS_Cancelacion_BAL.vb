@@ -532,7 +532,7 @@ Partial Public Class CLS_Cancelacion_BAL
                 _plantilla.AppendLine($"Folio de la factura: <b>{System.Net.WebUtility.HtmlEncode(dr(Literales.UUID).ToString())} </b><br>")
                 _plantilla.AppendLine($"Monto de la factura: <b>{Monto.ToString("c2")} </b><br>")
                 _plantilla.AppendLine($"Fecha de emision de la factura: <b>{estatus}</b><br>")
-                _plantilla.AppendLine($"Estatus de la factura: <b>{GetEstatusCancelacion(CType(dr(Literales.EstatusCancelacion), CLS_ComprobanteInfo.eEstatusCancelacion))}</b><br>")
+                _plantilla.AppendLine($"Estatus de la factura: <b>{GetEstatusCancelacion(CType(System.Enum.Parse(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), CStr(dr(Literales.EstatusCancelacion))), CLS_ComprobanteInfo.eEstatusCancelacion))}</b><br>")
                 _plantilla.AppendLine(Literales._table)
             Next
 
@@ -751,7 +751,7 @@ Partial Public Class CLS_Cancelacion_BAL
                         CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = If(String.IsNullOrWhiteSpace(Mensaje), Literales.Se_actualizo_el_estatus_de_la_solicitud, Mensaje), .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = dx})
 
                     Catch ex As Exception
-                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = String.Format(Literales.Ocurrieron_errores_al_reponder_la_solicit, ex.Message), .MssgDet = CStr(Factura(Literales.UUID).ToString = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), Factura(Literales.EstatusCancelacion))), .IntValue = dx})
+                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = String.Format(Literales.Ocurrieron_errores_al_reponder_la_solicit, ex.Message), .MssgDet = CStr(Factura(Literales.UUID)), .StrValue = CStr(Factura(Literales.EstatusCancelacion)), .IntValue = dx})
                     Finally
                         dx += 1
                     End Try

@@ -207,8 +207,8 @@ Public Class CLS_FacturasCancelacion_DAL
 
             ' The key column name differs from the property name Id, so it is copied explicitly.
             ' If the row also has a column named Id, the loop below overwrites this value.
-            If EntityRow.Table.Columns.Contains("ID_FACTURA_CANCELACION") AndAlso Not IsDBNull(EntityRow("ID_FACTURA_CANCELACION")) Then
-                entity.Id = EntityRow("ID_FACTURA_CANCELACION")
+            If EntityRow.Table.Columns.Contains(CLS_FacturasCancelacion_Info.FieldNames.Id) AndAlso Not IsDBNull(EntityRow(CLS_FacturasCancelacion_Info.FieldNames.Id)) Then
+                entity.Id = EntityRow(CLS_FacturasCancelacion_Info.FieldNames.Id)
             End If
             For i As Integer = 0 To piList.Length - 1
 
@@ -767,17 +767,17 @@ Salir:
     End Function
 
     ''' <summary>
-    ''' When several rows share the UUID, the one with the lowest ID_FACTURA_CANCELACION is
+    ''' When several rows share the UUID, the one with the lowest document number (NUM_DOC) is
     ''' returned.
     ''' </summary>
     Public Function GetCancelacionInfo(UUID As String) As CLS_FacturasCancelacion_Info
         Try
             If Not String.IsNullOrEmpty(HeaderTableName) Then
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE UUID='{1}' ORDER BY ID_FACTURA_CANCELACION", HeaderTableName, Replace(UUID, "'", "''")), ConnectionString)
+                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE UUID='{1}' ORDER BY NUM_DOC", HeaderTableName, Replace(UUID, "'", "''")), ConnectionString)
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                     Dim entity As CLS_FacturasCancelacion_Info = GetEntityObject(dt.Rows(0))
                     If entity IsNot Nothing Then
-                        Dim dtDetails As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE ID_FACTURA_CANCELACION= {1}", DetailTableName, entity.Id), ConnectionString)
+                        Dim dtDetails As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE NUM_DOC= {1}", DetailTableName, entity.Id), ConnectionString)
                         If dtDetails IsNot Nothing AndAlso dtDetails.Rows.Count > 0 Then
                             entity.Details = New List(Of CLS_FacturasCancelacion_Info.DetailsInfo)
                             For Each drDetails As DataRow In dtDetails.Rows
