@@ -17,21 +17,22 @@ Namespace Business
     Partial Public Class CLS_AdditionalComponentsBAL
         Partial Public Class eProductSupplier
             Inherits eBook.BusinessLayer.DefaultBooks.CLS_ProductSupplier
-            ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-            Private Const KFiscalDefaultSubset As String = "KFiscalDefaultSubset"
-            Private Const KFiscalModuleAlias As String = "KFiscalModuleAlias"
+            ' Constants this class reads whose declarations the first commit lacks: the products-per-supplier book, its
+            ' empty-set filter, columns, view and subset; the four view fields nothing names hold their own names.
+            Private Const KFiscalDefaultSubset As String = "eProductSupplier_Zalrevik_Subset"
+            Private Const KFiscalModuleAlias As String = "eProductSupplier"
             Private Const KProductSupplierAppliedCurrencyCode As String = "KProductSupplierAppliedCurrencyCode"
-            Private Const KProductSupplierBookAlias As String = "KProductSupplierBookAlias"
-            Private Const KProductSupplierCode As String = "KProductSupplierCode"
+            Private Const KProductSupplierBookAlias As String = "1 > 2"
+            Private Const KProductSupplierCode As String = "Clave"
             Private Const KProductSupplierCurrencyCode As String = "KProductSupplierCurrencyCode"
             Private Const KProductSupplierDescInt As String = "KProductSupplierDescInt"
-            Private Const KProductSupplierDescription As String = "KProductSupplierDescription"
+            Private Const KProductSupplierDescription As String = "Descripcion"
             Private Const KProductSupplierDocumentNumber As String = "KProductSupplierDocumentNumber"
-            Private Const KProductSupplierSupplierName As String = "KProductSupplierSupplierName"
-            Private Const KProductSupplierSupplierTaxId As String = "KProductSupplierSupplierTaxId"
-            Private Const KProductSupplierUnit As String = "KProductSupplierUnit"
-            Private Const KProductSupplierUnitPrice As String = "KProductSupplierUnitPrice"
-            Private Const KProductSupplierView As String = "KProductSupplierView"
+            Private Const KProductSupplierSupplierName As String = "RazonSocialProveedor"
+            Private Const KProductSupplierSupplierTaxId As String = "RFCProveedor"
+            Private Const KProductSupplierUnit As String = "Medida"
+            Private Const KProductSupplierUnitPrice As String = "ValorUnitario"
+            Private Const KProductSupplierView As String = "eProductSupplier_Zalrevik_View"
 
 #Region "Set Default ProductSupplier Template"
 

@@ -1,21 +1,23 @@
 ''' <summary>
-''' Field names and values of the eBook catalogue books; the first commit lacks their declarations, so each holds its own name.
+''' Field names and values of the eBook catalogue books: the products' columns (CLS_ProductInfo.FieldName), the
+''' payroll concepts' markers that Guardata's worker products use, and the suppliers' book and columns
+''' (CLS_SupplierBAL, CLS_SupplierInfo.FieldName); FIELD_UseTaxId, which nothing names, holds its own name.
 ''' </summary>
 Public NotInheritable Class CLS_BookConstants
-    Public Const FIELD_Address As String = "FIELD_Address"
-    Public Const FIELD_Code As String = "FIELD_Code"
-    Public Const FIELD_Description As String = "FIELD_Description"
-    Public Const FIELD_ExternalNumber As String = "FIELD_ExternalNumber"
-    Public Const FIELD_InternalNumber As String = "FIELD_InternalNumber"
-    Public Const FIELD_IsVisibleIn As String = "FIELD_IsVisibleIn"
-    Public Const FIELD_Name As String = "FIELD_Name"
-    Public Const FIELD_Price As String = "FIELD_Price"
-    Public Const FIELD_TaxId As String = "FIELD_TaxId"
+    Public Const FIELD_Address As String = "Calle"
+    Public Const FIELD_Code As String = "Clave"
+    Public Const FIELD_Description As String = "DescripcionLarga"
+    Public Const FIELD_ExternalNumber As String = "NoExterior"
+    Public Const FIELD_InternalNumber As String = "NoInterior"
+    Public Const FIELD_IsVisibleIn As String = "CodigoProducto"
+    Public Const FIELD_Name As String = "Descripcion"
+    Public Const FIELD_Price As String = "ValorUnitario"
+    Public Const FIELD_TaxId As String = "RFC"
     Public Const FIELD_UseTaxId As String = "FIELD_UseTaxId"
-    Public Const VALUE_BookCode_Suppliers As String = "VALUE_BookCode_Suppliers"
-    Public Const VALUE_EsDeduccion As String = "VALUE_EsDeduccion"
-    Public Const VALUE_EsHora_Extra As String = "VALUE_EsHora_Extra"
-    Public Const VALUE_EsIncapacidad As String = "VALUE_EsIncapacidad"
-    Public Const VALUE_EsPorcepcion As String = "VALUE_EsPorcepcion"
-    Public Const VALUE_Name_DefaultValue As String = "VALUE_Name_DefaultValue"
+    Public Const VALUE_BookCode_Suppliers As String = "eSupplier"
+    Public Const VALUE_EsDeduccion As String = "D"
+    Public Const VALUE_EsHora_Extra As String = "H"
+    Public Const VALUE_EsIncapacidad As String = "I"
+    Public Const VALUE_EsPorcepcion As String = "P"
+    Public Const VALUE_Name_DefaultValue As String = "Servicio"
 End Class

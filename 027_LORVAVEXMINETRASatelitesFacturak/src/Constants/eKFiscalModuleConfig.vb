@@ -1,6 +1,6 @@
 ''' <summary>
-''' Names of the fiscal module configuration; the first commit lacks their declarations, so each holds its own name.
+''' Names of the fiscal module configuration: the products-per-supplier book (CLS_ProductSupplier.BookName).
 ''' </summary>
 Public NotInheritable Class eKFiscalModuleConfig
-    Public Const KFiscalModuleAlias As String = "KFiscalModuleAlias"
+    Public Const KFiscalModuleAlias As String = "eProductSupplier"
 End Class

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Names of the product-supplier book; the first commit lacks their declarations, so each holds its own name.
+''' Names of the product-supplier book: the title of its Guardata subset.
 ''' </summary>
 Public NotInheritable Class eKProductIInfo
-    Public Const KProductSupplierAlias As String = "KProductSupplierAlias"
+    Public Const KProductSupplierAlias As String = "Productos proveedores"
 End Class
