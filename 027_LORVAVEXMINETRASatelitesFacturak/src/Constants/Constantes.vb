@@ -1,5 +1,6 @@
 ''' <summary>
-''' Names of columns, books and values the accounting and catalogue code reads; the first commit lacks their declarations, so each holds its own name.
+''' Names of columns, books and values the accounting and catalogue code reads; the first commit lacks their declarations. The field
+''' types hold the values the engine stores (CLS_Field.enumFieldType); the others hold their own names.
 ''' </summary>
 Public NotInheritable Class Constantes
     Public Const BIT As String = "BIT"
@@ -52,8 +53,8 @@ Public NotInheritable Class Constantes
     Public Const DECORATOR_SUBTOTAL As String = "DECORATOR_SUBTOTAL"
     Public Const Descripcion As String = "Descripcion"
     Public Const Estado As String = "Estado"
-    Public Const FieldTypeMemo As String = "FieldTypeMemo"
-    Public Const FieldTypeText As String = "FieldTypeText"
+    Public Const FieldTypeMemo As String = "MEMO"
+    Public Const FieldTypeText As String = "TEXTO"
     Public Const LICENCIA_DE_PRUEBAS As String = "LICENCIA_DE_PRUEBAS"
     Public Const REPORTE As String = "REPORTE"
     Public Const SELECT_OPERACION_BY_NUMERO_CONTROL As String = "SELECT_OPERACION_BY_NUMERO_CONTROL"

@@ -9,7 +9,8 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
 
 Namespace DataLayer.Interfaces
     Partial Public Class CLS_GenericSQLInterfaseDAO
-        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
+        ' Constants this class reads whose declarations the first commit lacks: the ALTER TABLE of the interface's header and
+        ' detail tables (aFactura, aFacturaDetalle, whose schemas the class loads); the others hold their own names.
         Private Const COL_FACTURAKCONDIFONESPAGO As String = "COL_FACTURAKCONDIFONESPAGO"
         Private Const COL_FACTURAKEMAIL As String = "COL_FACTURAKEMAIL"
         Private Const COL_FACTURAKESTATUS As String = "COL_FACTURAKESTATUS"
@@ -33,8 +34,8 @@ Namespace DataLayer.Interfaces
         Private Const INT_FLD_SERIE As String = "INT_FLD_SERIE"
         Private Const MONEDA_CLV_MXN As String = "MONEDA_CLV_MXN"
         Private Const _FORMAT_DATE_SQL As String = "FORMAT_DATE_SQL"
-        Private Const cSQL_Add_Column_Update_Detalle As String = "cSQL_Add_Column_Update_Detalle"
-        Private Const cSQL_Add_Column_Update_Encabezado As String = "cSQL_Add_Column_Update_Encabezado"
+        Private Const cSQL_Add_Column_Update_Detalle As String = "ALTER TABLE aFacturaDetalle{0}"
+        Private Const cSQL_Add_Column_Update_Encabezado As String = "ALTER TABLE aFactura{0}"
         Private Const cSQL_CREATE_TABLE_CATALOGOS As String = "cSQL_CREATE_TABLE_CATALOGOS"
         Private Const cSQL_Create_FacturaRelacionados_SQLCommand As String = "cSQL_Create_FacturaRelacionados_SQLCommand"
         Private Const cSQL_Update_CommaFields As String = "cSQL_Update_CommaFields"
