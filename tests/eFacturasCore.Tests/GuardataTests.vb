@@ -47,3 +47,35 @@ Public Class GuardataConfigurationTests
         Assert.False(Stored.ValidarEstatusSAT)
     End Sub
 End Class
+
+''' <summary>
+''' Guardata's XML import of a supplier's invoice (CLS_AdditionalComponentsBAL.FillAdditionalBooks,
+''' origin ProveedoresMod19): its concepts become products of that supplier in the products-per-supplier book.
+''' </summary>
+Public Class GuardataSupplierProductsTests
+    Implements IClassFixture(Of GuardataProject)
+
+    Public Sub New(ByVal Project As GuardataProject)
+    End Sub
+
+    <Fact>
+    Public Sub TheInvoiceConceptsAreStoredAsTheSuppliersProducts()
+        Dim Xml As String = Path.Combine(Path.GetTempPath(), "efc_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(Xml, "<?xml version=""1.0"" encoding=""UTF-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" version=""3.2"" fecha=""2017-03-01T10:00:00"" subTotal=""25.50"" total=""25.50"" tipoDeComprobante=""ingreso"">" &
+            "<cfdi:Emisor rfc=""PRO010101AB1"" nombre=""Proveedora del Norte""/><cfdi:Receptor rfc=""REC010101CD2"" nombre=""Receptora""/>" &
+            "<cfdi:Conceptos><cfdi:Concepto cantidad=""1"" unidad=""Pieza"" noIdentificacion=""TOR-10"" descripcion=""Tornillo"" valorUnitario=""25.50"" importe=""25.50""/></cfdi:Conceptos>" &
+            "</cfdi:Comprobante>")
+        Try
+            Call New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AdditionalComponentsBAL().FillAdditionalBooks("ProveedoresMod19", Xml, New List(Of Boolean) From {False, False, False, False, True, False})
+        Finally
+            File.Delete(Xml)
+        End Try
+
+        Dim Products = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_ProductSupplier With {.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString}.
+            FindBy(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo With {.Code = "TOR-10", .RFCProveedor = "PRO010101AB1"})
+        Assert.Single(Products)
+        Assert.Equal("Tornillo", Products(0).Name)
+        Assert.Equal("Proveedora del Norte", Products(0).RazonSocialProveedor)
+    End Sub
+End Class
