@@ -79,3 +79,27 @@ Public Class GuardataSupplierProductsTests
         Assert.Equal("Proveedora del Norte", Products(0).RazonSocialProveedor)
     End Sub
 End Class
+
+''' <summary>
+''' Guardata's installer step that gives the additional books their default subsets (CLS_Guardata.SetAlterTables):
+''' the suppliers' and the products-per-supplier subsets are made over their books' views, once.
+''' </summary>
+Public Class GuardataSupplierSubsetsTests
+    Implements IClassFixture(Of GuardataProject)
+
+    Public Sub New(ByVal Project As GuardataProject)
+    End Sub
+
+    <Fact>
+    Public Sub TheSuppliersSubsetsAreMadeOverTheirBooks()
+        Dim Suppliers = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AdditionalComponentsBAL.eSupplier().GetOrCreateDefaultSubset()
+        Dim Products = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AdditionalComponentsBAL.eProductSupplier().GetOrCreateDefaultSubset()
+
+        Assert.NotNull(Suppliers)
+        Assert.True(Suppliers.SourceId > 0)
+        Assert.NotNull(Products)
+        Assert.Equal("Productos proveedores", Products.Title)
+        Assert.True(Products.SourceId > 0)
+        Assert.Equal(Products.Id, New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AdditionalComponentsBAL.eProductSupplier().GetOrCreateDefaultSubset().Id)
+    End Sub
+End Class

@@ -24,22 +24,23 @@ Partial Public Class CLS_AdditionalComponentsBAL
 
     Partial Public Class eSupplier
         Inherits CLS_SupplierBAL
-        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-        Private Const eSupplierGuardata As String = "eSupplierGuardata"
-        Private Const eSupplierTitle As String = "eSupplierTitle"
-        Private Const eSupplier_CP As String = "eSupplier_CP"
-        Private Const eSupplier_Ciudad As String = "eSupplier_Ciudad"
-        Private Const eSupplier_Colonia As String = "eSupplier_Colonia"
-        Private Const eSupplier_Direccion As String = "eSupplier_Direccion"
-        Private Const eSupplier_EXT As String = "eSupplier_EXT"
-        Private Const eSupplier_Estado As String = "eSupplier_Estado"
-        Private Const eSupplier_ID As String = "eSupplier_ID"
-        Private Const eSupplier_INT As String = "eSupplier_INT"
-        Private Const eSupplier_Municipio As String = "eSupplier_Municipio"
-        Private Const eSupplier_Nombre As String = "eSupplier_Nombre"
-        Private Const eSupplier_Pais As String = "eSupplier_Pais"
-        Private Const eSupplier_RAzonSocial As String = "eSupplier_RAzonSocial"
-        Private Const eSupplier_RFC As String = "eSupplier_RFC"
+        ' Constants this class reads whose declarations the first commit lacks: the suppliers' book (CLS_SupplierBAL.BookName),
+        ' the filter that opens it empty and its columns (CLS_SupplierInfo.FieldName), as Guardata's own supplier import writes them.
+        Private Const eSupplierGuardata As String = "1 > 2"
+        Private Const eSupplierTitle As String = "eSupplier"
+        Private Const eSupplier_CP As String = "CodigoPostal"
+        Private Const eSupplier_Ciudad As String = "Localidad"
+        Private Const eSupplier_Colonia As String = "Colonia"
+        Private Const eSupplier_Direccion As String = "Calle"
+        Private Const eSupplier_EXT As String = "NoExterior"
+        Private Const eSupplier_Estado As String = "Estado"
+        Private Const eSupplier_ID As String = "Referencia"
+        Private Const eSupplier_INT As String = "NoInterior"
+        Private Const eSupplier_Municipio As String = "Municipio"
+        Private Const eSupplier_Nombre As String = "NombreComercial"
+        Private Const eSupplier_Pais As String = "Pais"
+        Private Const eSupplier_RAzonSocial As String = "RazonSocial"
+        Private Const eSupplier_RFC As String = "RFC"
 
         ''' <summary>
         ''' Returns the subset stored under "eSupplier_Guardata_Subset", or creates it on first use.
