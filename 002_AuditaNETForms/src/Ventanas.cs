@@ -411,17 +411,6 @@ namespace AuditaNET.Forms.SATWSProcess
     }
 }
 
-namespace AuditaNET.Forms.SATProcess
-{
-    /// <summary>Manual import of the XML files of a folder (ANRI), with the import options of its request.</summary>
-    public class xANC710010 : eBookGeneralRibbonForm
-    {
-        public string Path { get; set; }
-        public LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo solicitud { get; set; }
-        public bool AutoStart { get; set; }
-    }
-}
-
 namespace AuditaNET.Forms.ERP
 {
     /// <summary>ANDW.</summary>
