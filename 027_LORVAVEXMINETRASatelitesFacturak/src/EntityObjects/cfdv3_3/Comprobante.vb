@@ -7,7 +7,7 @@ Namespace EntityObjects.cfdv3_3
         Public Const [Namespace] As String = "http://www.sat.gob.mx/cfd/3"
         Private Shared sSerializer As System.Xml.Serialization.XmlSerializer
         <System.Xml.Serialization.XmlElementAttribute("CfdiRelacionados")>
-        Public Property CfdiRelacionados As ComprobanteCfdiRelacionados
+        Public Property CfdiRelacionados As ComprobanteCfdiRelacionados = New ComprobanteCfdiRelacionados
         <System.Xml.Serialization.XmlElementAttribute("Emisor")>
         Public Property Emisor As ComprobanteEmisor
         <System.Xml.Serialization.XmlElementAttribute("Receptor")>
@@ -60,6 +60,11 @@ Namespace EntityObjects.cfdv3_3
         Public Property LugarExpedicion As String
         <System.Xml.Serialization.XmlAttributeAttribute("Confirmacion")>
         Public Property Confirmacion As String
+
+        ''' <summary>A receipt without related CFDIs reads them empty and writes no element for them.</summary>
+        Public Function ShouldSerializeCfdiRelacionados() As Boolean
+            Return CfdiRelacionados IsNot Nothing AndAlso (CfdiRelacionados.CfdiRelacionado.Count > 0 OrElse Not String.IsNullOrEmpty(CfdiRelacionados.TipoRelacion))
+        End Function
 
         Private Shared ReadOnly Property Serializer As System.Xml.Serialization.XmlSerializer
             Get

@@ -169,10 +169,9 @@ Namespace BusinessLayer.Importacion
 
                     FieldsImportInfo.Detalle = New List(Of CLS_FieldsImportDetail_Info)
 
-                    ' The filter uses BookOrigen alone, so every row with this origin book joins
-                    ' this header, whatever its Producto or BookDestino. Single quotes are doubled
-                    ' so the value fits the DataTable filter expression.
-                    Dim Registros() As DataRow = DTData.Select(String.Format("BookOrigen = '{0}'", HeaderRow.Item("BookOrigen").ToString().Replace("'", "''")))
+                    ' The rows of this product and origin book join this header. Single quotes are
+                    ' doubled so the values fit the DataTable filter expression.
+                    Dim Registros() As DataRow = DTData.Select(String.Format("Producto = '{0}' AND BookOrigen = '{1}'", HeaderRow.Item("Producto").ToString().Replace("'", "''"), HeaderRow.Item("BookOrigen").ToString().Replace("'", "''")))
 
                     For Each Rw As DataRow In Registros
                         FieldsImportDetailInfo = New CLS_FieldsImportDetail_Info

@@ -24,7 +24,7 @@ Namespace eBook.BusinessLayer.DefaultBooks
         End Sub
 
         Public Function GetClientsBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
-            Return DefaultBookStructure.Build(AssemblyName, BookName, "Clientes", TemplateVersion, "clientImg", PartyFields)
+            Return DefaultBookStructure.Build(AssemblyName, BookName, "Clientes", TemplateVersion, "clientImg", ClientFields)
         End Function
 
         ''' <summary>The client with this RFC, or Nothing.</summary>

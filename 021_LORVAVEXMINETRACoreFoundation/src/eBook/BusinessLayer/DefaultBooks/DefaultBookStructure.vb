@@ -26,7 +26,15 @@ Namespace eBook.BusinessLayer.DefaultBooks
             (CLS_SupplierInfo.FieldName.Pais, "País", 100, False),
             (CLS_SupplierInfo.FieldName.CodigoPostal, "Código postal", 10, False),
             (CLS_SupplierInfo.FieldName.Telefono, "Teléfono", 30, False),
-            (CLS_SupplierInfo.FieldName.Email, "Correo electrónico", 300, False)}
+            (CLS_SupplierInfo.FieldName.Email, "Correo electrónico", 300, False),
+            (CLS_SupplierInfo.FieldName.Referencia, "Referencia", 250, False),
+            ("RegimenFiscalReceptor", "Régimen fiscal", 10, False)}
+
+        ''' <summary>The clients' book adds what a CFDI's receiver carries besides the party fields (the SAT import fills them).</summary>
+        Friend ReadOnly ClientFields As (Name As String, Caption As String, Length As Integer, Mandatory As Boolean)() = PartyFields.Concat({
+            ("UsoCFDI", "Uso del CFDI", 10, False),
+            ("NumRegIdTrib", "Núm. registro de identidad fiscal", 40, False),
+            ("ResidenciaFiscal", "Residencia fiscal", 10, False)}).ToArray()
 
         ''' <summary>
         ''' The integrator configuration with this key; when there is none and the book exists, one

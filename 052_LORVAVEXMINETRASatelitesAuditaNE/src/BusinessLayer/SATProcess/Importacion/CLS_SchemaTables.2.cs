@@ -61,8 +61,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 Table("eProduct", "Clave Descripcion Medida ValorUnitario"),
                 Table("eProductSupplier", "Clave Descripcion Medida ValorUnitario RFCProveedor RazonSocialProveedor"),
                 Table("eProductTrabajador", "Clave Descripcion Medida CodigoProducto ValorUnitario"),
-                Table("AditionalBooksMaster", "Book TableTemp FieldsKey Overwrite TipoMovimiento TipoPercepcion_Deduccion Concepto Clave ImporteExento ImporteGravado Procesado DiasHorasExtra HorasExtra ImportePagadoHorasExtra TipoHorasExtra DescuentoIncapacidad DiasIncapacidad TipoIncapacidad")
+                Table("AditionalBooksMaster", "Book TableTemp FieldsKey Fields Overwrite TipoMovimiento TipoPercepcion_Deduccion Concepto Clave ImporteExento ImporteGravado Procesado DiasHorasExtra HorasExtra ImportePagadoHorasExtra TipoHorasExtra DescuentoIncapacidad DiasIncapacidad TipoIncapacidad")
             });
+            // the import finds a catalogue's row by its book (Rows.Find) and writes there the fields it bulk-inserts
+            DataTable master = ds.Tables["AditionalBooksMaster"];
+            master.PrimaryKey = new[] { master.Columns["Book"] };
             return ds;
         }
 
@@ -97,7 +100,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         type = typeof(double); break;
                     case "FHA_ALTA": case "FHA_CAMBIO":
                         type = typeof(DateTime); break;
-                    case "ACTUALIZADO":
+                    case "ACTUALIZADO": case "IsValid":
                         type = typeof(bool); break;
                     default:
                         type = typeof(string); break;
