@@ -36,7 +36,7 @@ Public Class BookInstallerTests
         Dim Book As CLS_BookInfo = New CLS_Book().GetBook(Client.BookName)
         Dim Template As New CLS_Template(Book.TemplateId)
         Assert.Equal(Client.BookName, Template.Description)
-        Assert.Equal(15, Template.Fields.Count)
+        Assert.Equal(20, Template.Fields.Count)
         Assert.True(DataAccess.SqlHelper.TableContainsColumn(Book.HeaderTableName, "RFC", [GLOBAL].CONFIG.SystemConnectionString))
         Assert.True(New CLS_Book().ChkifBookExists("eSupplier"))
 
