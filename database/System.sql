@@ -777,3 +777,22 @@ CREATE TABLE [EmailTemplate_Sist] (
     [Body] NVARCHAR(4000) NULL, [ProgramSec] NVARCHAR(4000) NULL, [IdSec] INT NULL, [SendViaWebService] BIT NULL
 )
 GO
+
+-- The users' restrictions that Guardata's and Facturak's lists of gMaestra read by the signed-in user's initials
+-- (CLS_gMaestraDAL: Usuarios' RestringirSerie and RestringirRFC; USUARIOS' IDGRUPO and SERIEPUNTOVENTA, joined to
+-- GRUPOS' ID and ESADMIN). SQL Server's names are case-insensitive, so Usuarios and USUARIOS are one table. A user
+-- with no row is restricted by nothing.
+CREATE TABLE [Usuarios] (
+    [Iniciales] NVARCHAR(50) NULL,
+    [RestringirSerie] BIT NULL,
+    [RestringirRFC] BIT NULL,
+    [IDGRUPO] INT NULL,
+    [SERIEPUNTOVENTA] NVARCHAR(50) NULL
+)
+GO
+
+CREATE TABLE [GRUPOS] (
+    [ID] INT IDENTITY(1,1) PRIMARY KEY,
+    [ESADMIN] BIT NULL
+)
+GO

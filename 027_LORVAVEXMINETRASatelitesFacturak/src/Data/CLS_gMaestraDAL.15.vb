@@ -10,22 +10,26 @@ Imports iTextSharp.text.pdf
 
 Namespace Data
     Partial Public Class CLS_gMaestraDAL
-        ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-        Private Const BOOK_DOCTOS As String = "BOOK_DOCTOS"
-        Private Const BOOK_PAGOS As String = "BOOK_PAGOS"
-        Private Const BOOK_PAGOS_TOTALES As String = "BOOK_PAGOS_TOTALES"
-        Private Const BookTimbradoEmitidos As String = "BookTimbradoEmitidos"
+        ' Constants this class reads whose declarations the first commit lacks. The books are those Guardata's installer
+        ' makes: the master book gMaestra (the month's lists, the annual reports, the generated invoices' status),
+        ' its vouchers' book gComprobanteENC (related to gMaestra by IdgMaestra; its header table has the book's name)
+        ' and the payment complements' books. The others stand for nothing any installer or schema makes (README) and
+        ' hold their own names.
+        Private Const BOOK_DOCTOS As String = Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.CLS_ComplementosPagosDAL.m_BookName3
+        Private Const BOOK_PAGOS As String = Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.CLS_ComplementosPagosDAL.m_BookName2
+        Private Const BOOK_PAGOS_TOTALES As String = Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.CLS_ComplementosPagosDAL.m_BookName7
+        Private Const BookTimbradoEmitidos As String = m_BookName
         Private Const CONS_CFDI_RELACCIONADO As String = "CONS_CFDI_RELACCIONADO"
         Private Const DBFACTURAK As String = "DBFACTURAK"
         Private Const FieldPattern As String = "FieldPattern"
-        Private Const NOMBRE_LIBRO_GF_FACTURAS_GENERADAS As String = "NOMBRE_LIBRO_GF_FACTURAS_GENERADAS"
-        Private Const NOMBRE_LIBRO_GF_FACTURAS_GENERADAS_COMPROBANTES As String = "NOMBRE_LIBRO_GF_FACTURAS_GENERADAS_COMPROBANTES"
+        Private Const NOMBRE_LIBRO_GF_FACTURAS_GENERADAS As String = m_BookName
+        Private Const NOMBRE_LIBRO_GF_FACTURAS_GENERADAS_COMPROBANTES As String = CLS_gComprobanteDAL.m_BookName
         Private Const SatelliteProcnasa As String = "SatelliteProcnasa"
-        Private Const _PrefixComprobante As String = "PrefixComprobante"
-        Private Const _PrefixRelComprobante As String = "PrefixRelComprobante"
+        Private Const _PrefixComprobante As String = CLS_gComprobanteDAL.m_BookName
+        Private Const _PrefixRelComprobante As String = CLS_gComprobanteDAL.m_BookName
         Private Const _PrefixRelMaestra As String = "PrefixRelMaestra"
         Private Const _PrefixReporte_CentroCostos As String = "PrefixReporte_CentroCostos"
-        Private Const _PrefixTable As String = "PrefixTable"
+        Private Const _PrefixTable As String = m_BookName
 
         Private _bookConnectionString As String
         Private _Join As Integer

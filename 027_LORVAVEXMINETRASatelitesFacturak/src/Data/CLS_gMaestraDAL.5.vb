@@ -285,6 +285,7 @@ Partial Public Class CLS_gMaestraDAL
                 vSql.AppendLine(String.Format("{0},", FieldName.ISHImporte))
                 vSql.AppendLine(String.Format("{0},", FieldName.VersionCFDI))
                 vSql.AppendLine(String.Format("{0},", FieldName.FormaDePago))
+                vSql.AppendLine(String.Format("{0},", FieldName.MontoPago))
                 ' There is no trailing comma here; the following columns start with a comma, so
                 ' the list stays valid whether or not XML is added.
                 vSql.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
@@ -294,7 +295,7 @@ Partial Public Class CLS_gMaestraDAL
                 End If
                 ' Mes is compared as a quoted string and Año as an unquoted integer. Origen always
                 ' passes through BuildLiteralList before it reaches the IN list.
-                vSql.AppendLine(String.Format("from {0} Where Mes = '{1}' and Año = {2} and {3} IN ({4}){5}", strHeaderTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Origen, BuildLiteralList(Origen), strTmp))
+                vSql.AppendLine(String.Format("from {0} Where {6} = '{1}' and {7} = {2} and {3} IN ({4}){5}", strHeaderTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Origen, BuildLiteralList(Origen), strTmp, FieldName.Mes, FieldName.Año))
 
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(vSql.ToString, ConnectionString)
 

@@ -167,9 +167,11 @@ Public Class CLS_gMaestraInfo
     Public Property ExtraNumerico10 As String
 
     ''' <summary>
-    ''' Each property returns its own name through NameOf, so renaming a property here also renames
-    ''' the text it returns. The properties are Overridable, so a derived class can return other
-    ''' names without changing callers that hold a FieldNames reference.
+    ''' The columns of the master book gMaestra as Guardata's installer makes them: most properties
+    ''' return their own name through NameOf, those whose column is spelled otherwise (Año,
+    ''' TipoDeCambio, VersionCFDI, FechaUltSAT) the DataBaseFieldName below. The properties are
+    ''' Overridable, so a derived class can return other names without changing callers that hold a
+    ''' FieldNames reference.
     ''' </summary>
     Public Class FieldNames
         Public Overridable ReadOnly Property ID As String
@@ -189,7 +191,7 @@ Public Class CLS_gMaestraInfo
         End Property
         Public Overridable ReadOnly Property FechaUltSAT As String
             Get
-                Return NameOf(FechaUltSAT)
+                Return DataBaseFieldName.FechaUltSAT
             End Get
         End Property
         Public Overridable ReadOnly Property FechaPago As String
@@ -239,7 +241,7 @@ Public Class CLS_gMaestraInfo
         End Property
         Public Overridable ReadOnly Property Año As String
             Get
-                Return NameOf(Año)
+                Return DataBaseFieldName.Año
             End Get
         End Property
         Public Overridable ReadOnly Property Mes As String
@@ -339,7 +341,7 @@ Public Class CLS_gMaestraInfo
         End Property
         Public Overridable ReadOnly Property TipoDeCambio As String
             Get
-                Return NameOf(TipoDeCambio)
+                Return DataBaseFieldName.TipoDeCambio
             End Get
         End Property
         Public Overridable ReadOnly Property ClaveNomina As String
@@ -379,12 +381,12 @@ Public Class CLS_gMaestraInfo
         End Property
         Public Overridable ReadOnly Property VersionCFDI As String
             Get
-                Return NameOf(VersionCFDI)
+                Return DataBaseFieldName.Version
             End Get
         End Property
         Public Overridable ReadOnly Property Version As String
             Get
-                Return NameOf(VersionCFDI)
+                Return DataBaseFieldName.Version
             End Get
         End Property
         Public Overridable ReadOnly Property FormaDePago As String
