@@ -108,6 +108,48 @@ Public Class MenuOptionTests
         Assert.Equal(Now.Year & " Marzo 2 174", String.Format("{0} {1} {2} {3}", CInt(Month("Anio")), Month("Mes"), Month("Comprobantes"), CInt(Month("Total"))))
     End Sub
 
+    ''' <summary>SINF_GRUPOS' monthly window and its search, pressed on this month as the window opens: the month's documents of the master book, listed.</summary>
+    <Fact>
+    Public Sub The_monthly_window_option_lists_the_months_documents()
+        ' The module's rights (the window's origins); a grouping of the customers; two documents this month, one the month before.
+        Call New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyGuardataPermissions()
+        Dim Book As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA(), Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = LORVAVEX.EVRERA.GLOBAL.CONFIG
+        Dim Spanish As Globalization.CultureInfo = Globalization.CultureInfo.GetCultureInfo("es-MX"), Before As Date = Now.AddMonths(-1)
+        Dim Month As Func(Of Date, String) = Function(d) Spanish.TextInfo.ToTitleCase(Spanish.DateTimeFormat.GetMonthName(d.Month))
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Nombre, Origen) VALUES (1, 1, 'Ventas', 'Clientes')", Book.GetHeaderTableName("gAgrupaciones")), Config.SystemConnectionString)
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Serie, Folio, UUID, AgrupacionId, Moneda, Subtotal, Iva, Total, Cancelado) VALUES " &
+            "(1, 1, {1}, '{2}', 'Clientes', 'I', 'A', '1', 'U1', 1, 'MXN', 100, 16, 116, 0), (2, 2, {1}, '{2}', 'Clientes', 'I', 'A', '2', 'U2', 1, 'MXN', 50, 8, 58, 0), (3, 3, {3}, '{4}', 'Clientes', 'I', 'A', '3', 'U3', 1, 'MXN', 1, 1, 1, 0)",
+            Book.GetHeaderTableName("gMaestra"), Now.Year, Month(Now), Before.Year, Month(Before)), Config.SystemConnectionString)
+        Dim Messages As New List(Of String), Listed As IEnumerable(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo) = Nothing
+        Using Closer As New Timer() With {.Interval = 100}
+            ' The window's search as the user presses it once the window is active.
+            AddHandler Closer.Tick, Sub()
+                                        For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                            If TypeOf Window Is Forms.GuardataImportForm Then
+                                                Closer.Stop()
+                                                Try
+                                                    ' Its first activation, as the user's click on the loaded window gives it (under Xvfb one came while it loaded, and was let pass).
+                                                    CType(Window, Forms.GuardataImportForm).bStart = True
+                                                    GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {EventArgs.Empty})
+                                                    Using Search As New DialogCloser()
+                                                        GetType(Forms.GuardataImportForm).GetMethod("SearchSimpleButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                        Messages.AddRange(Search.Texts.Where(Function(t) t <> Window.Text))
+                                                    End Using
+                                                    Listed = CType(Window.Controls.Find("ImportGrid2Control1", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
+                                                Finally
+                                                    Closer.Start()
+                                                End Try
+                                            End If
+                                            Window.Close()
+                                        Next
+                                    End Sub
+            Closer.Start()
+            Run("SINF_GRUPOS", Config.SystemConnectionString)
+        End Using
+        Assert.Empty(Messages)
+        Assert.Equal({"1", "2"}, Listed.Select(Function(Document) Document.Folio).OrderBy(Function(Folio) Folio))
+    End Sub
+
     ''' <summary>The annual sales and purchases reports, found under the names the installer saved them by: each asks its questions.</summary>
     <Fact>
     Public Sub The_annual_sales_and_purchases_options_open_the_reports_the_installer_saved()

@@ -114,10 +114,15 @@ namespace DevExpress.XtraPivotGrid
             return row >= 0 && col >= 0 && row < cells.GetLength(0) && col < cells.GetLength(1) ? cells[row, col] : null;
         }
 
+        /// <summary>The focused data cell: the table's current cell when it is one, else the first data cell of its
+        /// row (of the first row when there is none), as a pivot grid keeps its focus on a data cell, the top left one
+        /// until the user moves it.</summary>
         internal Cell FocusedCell()
         {
             var c = table.CurrentCell;
-            return c == null ? null : CellAt(c.RowIndex, c.ColumnIndex);
+            var cell = c == null ? null : CellAt(c.RowIndex, c.ColumnIndex);
+            for (int col = 0; cell == null && col < cells.GetLength(1); col++) cell = CellAt(c == null ? 0 : c.RowIndex, col);
+            return cell;
         }
 
         IList Records() { return XtraEditors.ListSource.Rows(dataSource, null); }
