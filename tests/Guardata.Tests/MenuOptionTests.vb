@@ -160,6 +160,14 @@ Public Class MenuOptionTests
         End Using
     End Sub
 
+    ''' <summary>GBG's report query: the procedure the installer creates for it reads the master book's table.</summary>
+    <Fact>
+    Public Sub The_annual_sales_reports_procedure_reads_the_master_books_table()
+        Dim Maestra As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
+        Dim Text As String = CStr(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar("SELECT ROUTINE_DEFINITION FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_NAME = 'spgReportesGetVentasAnualesReportAddIn'", LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))
+        Assert.Matches("FROM\s+\[" & Maestra & "\]", Text)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
         LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
