@@ -38,6 +38,36 @@ Public Class MenuOptionTests
         MenuOption.PerformOption()
     End Sub
 
+    ''' <summary>
+    ''' Runs an option and closes the windows it opens (their names returned); the window of type T first gets Search, the
+    ''' user's actions on it, whose messages are closed and kept in Messages.
+    ''' </summary>
+    Private Shared Function RunSearching(Of T As Form)(ByVal Key As String, ByVal Messages As List(Of String), ByVal Search As Action(Of T), ByVal ParamArray Parameters As String()) As List(Of String)
+        Dim Windows As New List(Of String)
+        Using Closer As New Timer() With {.Interval = 100}
+            AddHandler Closer.Tick, Sub()
+                                        For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                            Windows.Add(Window.GetType().Name)
+                                            If TypeOf Window Is T Then
+                                                Closer.Stop()
+                                                Try
+                                                    Using Closing As New DialogCloser()
+                                                        Search(CType(Window, T))
+                                                        Messages.AddRange(Closing.Texts.Where(Function(Text) Text <> Window.Text))
+                                                    End Using
+                                                Finally
+                                                    Closer.Start()
+                                                End Try
+                                            End If
+                                            Window.Close()
+                                        Next
+                                    End Sub
+            Closer.Start()
+            Run(Key, Parameters)
+        End Using
+        Return Windows
+    End Function
+
     <Fact>
     Public Sub An_option_key_opens_its_window_whatever_its_case_and_spaces()
         Using Closer As New DialogCloser()
@@ -78,30 +108,11 @@ Public Class MenuOptionTests
         Call New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyGuardataPermissions()
         Dim Maestra As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
         LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Subtotal, Iva, Total, Cancelado) VALUES (1, 1, {1}, 'Marzo', 'Clientes', 'I', 100, 16, 116, 0), (2, 2, {1}, 'Marzo', 'Clientes', 'I', 50, 8, 58, 0), (3, 3, {2}, 'Marzo', 'Clientes', 'I', 1, 1, 1, 0)", Maestra, Now.Year, Now.Year - 1), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
-        Dim Windows As New List(Of String), Messages As New List(Of String), Summary As DataTable = Nothing
-        Using Closer As New Timer() With {.Interval = 100}
-            ' Closes the windows the option opens, the summary once its search has run (its error messages closed and kept).
-            AddHandler Closer.Tick, Sub()
-                                        For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-                                            Windows.Add(Window.GetType().Name)
-                                            If TypeOf Window Is Forms.AnnualSummaryForm Then
-                                                Closer.Stop()
-                                                Try
-                                                    Using Search As New DialogCloser()
-                                                        GetType(Forms.AnnualSummaryForm).GetMethod("Año2ButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
-                                                        Messages.AddRange(Search.Texts.Where(Function(t) t <> Window.Text))
-                                                    End Using
-                                                    Summary = CType(Window.Controls.Find("ResultpivotGridControl", True).Single(), DevExpress.XtraPivotGrid.PivotGridControl).DataSource
-                                                Finally
-                                                    Closer.Start()
-                                                End Try
-                                            End If
-                                            Window.Close()
-                                        Next
-                                    End Sub
-            Closer.Start()
-            Run("GAK")
-        End Using
+        Dim Messages As New List(Of String), Summary As DataTable = Nothing
+        Dim Windows As List(Of String) = RunSearching(Of Forms.AnnualSummaryForm)("GAK", Messages, Sub(Window)
+                                                                                             GetType(Forms.AnnualSummaryForm).GetMethod("Año2ButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                                                             Summary = CType(Window.Controls.Find("ResultpivotGridControl", True).Single(), DevExpress.XtraPivotGrid.PivotGridControl).DataSource
+                                                                                         End Sub)
         Assert.Equal({"AnnualSummaryForm"}, Windows)
         Assert.Empty(Messages)
         Dim Month As DataRow = Assert.Single(Summary.Rows.Cast(Of DataRow)())
@@ -121,31 +132,13 @@ Public Class MenuOptionTests
             "(1, 1, {1}, '{2}', 'Clientes', 'I', 'A', '1', 'U1', 1, 'MXN', 100, 16, 116, 0), (2, 2, {1}, '{2}', 'Clientes', 'I', 'A', '2', 'U2', 1, 'MXN', 50, 8, 58, 0), (3, 3, {3}, '{4}', 'Clientes', 'I', 'A', '3', 'U3', 1, 'MXN', 1, 1, 1, 0)",
             Book.GetHeaderTableName("gMaestra"), Now.Year, Month(Now), Before.Year, Month(Before)), Config.SystemConnectionString)
         Dim Messages As New List(Of String), Listed As IEnumerable(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo) = Nothing
-        Using Closer As New Timer() With {.Interval = 100}
-            ' The window's search as the user presses it once the window is active.
-            AddHandler Closer.Tick, Sub()
-                                        For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-                                            If TypeOf Window Is Forms.GuardataImportForm Then
-                                                Closer.Stop()
-                                                Try
-                                                    ' Its first activation, as the user's click on the loaded window gives it (under Xvfb one came while it loaded, and was let pass).
-                                                    CType(Window, Forms.GuardataImportForm).bStart = True
-                                                    GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {EventArgs.Empty})
-                                                    Using Search As New DialogCloser()
-                                                        GetType(Forms.GuardataImportForm).GetMethod("SearchSimpleButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
-                                                        Messages.AddRange(Search.Texts.Where(Function(t) t <> Window.Text))
-                                                    End Using
-                                                    Listed = CType(Window.Controls.Find("ImportGrid2Control1", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
-                                                Finally
-                                                    Closer.Start()
-                                                End Try
-                                            End If
-                                            Window.Close()
-                                        Next
-                                    End Sub
-            Closer.Start()
-            Run("SINF_GRUPOS", Config.SystemConnectionString)
-        End Using
+        RunSearching(Of Forms.GuardataImportForm)("SINF_GRUPOS", Messages, Sub(Window)
+                                                                               ' Its first activation, as the user's click on the loaded window gives it (under Xvfb one came while it loaded, and was let pass).
+                                                                               Window.bStart = True
+                                                                               GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {EventArgs.Empty})
+                                                                               GetType(Forms.GuardataImportForm).GetMethod("SearchSimpleButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                                               Listed = CType(Window.Controls.Find("ImportGrid2Control1", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
+                                                                           End Sub, Config.SystemConnectionString)
         Assert.Empty(Messages)
         Assert.Equal({"1", "2"}, Listed.Select(Function(Document) Document.Folio).OrderBy(Function(Folio) Folio))
     End Sub
