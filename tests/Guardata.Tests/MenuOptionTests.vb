@@ -38,6 +38,36 @@ Public Class MenuOptionTests
         MenuOption.PerformOption()
     End Sub
 
+    ''' <summary>
+    ''' Runs an option and closes the windows it opens (their names returned); the window of type T first gets Search, the
+    ''' user's actions on it, whose messages are closed and kept in Messages.
+    ''' </summary>
+    Private Shared Function RunSearching(Of T As Form)(ByVal Key As String, ByVal Messages As List(Of String), ByVal Search As Action(Of T), ByVal ParamArray Parameters As String()) As List(Of String)
+        Dim Windows As New List(Of String)
+        Using Closer As New Timer() With {.Interval = 100}
+            AddHandler Closer.Tick, Sub()
+                                        For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                            Windows.Add(Window.GetType().Name)
+                                            If TypeOf Window Is T Then
+                                                Closer.Stop()
+                                                Try
+                                                    Using Closing As New DialogCloser()
+                                                        Search(CType(Window, T))
+                                                        Messages.AddRange(Closing.Texts.Where(Function(Text) Text <> Window.Text))
+                                                    End Using
+                                                Finally
+                                                    Closer.Start()
+                                                End Try
+                                            End If
+                                            Window.Close()
+                                        Next
+                                    End Sub
+            Closer.Start()
+            Run(Key, Parameters)
+        End Using
+        Return Windows
+    End Function
+
     <Fact>
     Public Sub An_option_key_opens_its_window_whatever_its_case_and_spaces()
         Using Closer As New DialogCloser()
@@ -78,34 +108,39 @@ Public Class MenuOptionTests
         Call New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyGuardataPermissions()
         Dim Maestra As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
         LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Subtotal, Iva, Total, Cancelado) VALUES (1, 1, {1}, 'Marzo', 'Clientes', 'I', 100, 16, 116, 0), (2, 2, {1}, 'Marzo', 'Clientes', 'I', 50, 8, 58, 0), (3, 3, {2}, 'Marzo', 'Clientes', 'I', 1, 1, 1, 0)", Maestra, Now.Year, Now.Year - 1), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
-        Dim Windows As New List(Of String), Messages As New List(Of String), Summary As DataTable = Nothing
-        Using Closer As New Timer() With {.Interval = 100}
-            ' Closes the windows the option opens, the summary once its search has run (its error messages closed and kept).
-            AddHandler Closer.Tick, Sub()
-                                        For Each Window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-                                            Windows.Add(Window.GetType().Name)
-                                            If TypeOf Window Is Forms.AnnualSummaryForm Then
-                                                Closer.Stop()
-                                                Try
-                                                    Using Search As New DialogCloser()
-                                                        GetType(Forms.AnnualSummaryForm).GetMethod("Año2ButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
-                                                        Messages.AddRange(Search.Texts.Where(Function(t) t <> Window.Text))
-                                                    End Using
-                                                    Summary = CType(Window.Controls.Find("ResultpivotGridControl", True).Single(), DevExpress.XtraPivotGrid.PivotGridControl).DataSource
-                                                Finally
-                                                    Closer.Start()
-                                                End Try
-                                            End If
-                                            Window.Close()
-                                        Next
-                                    End Sub
-            Closer.Start()
-            Run("GAK")
-        End Using
+        Dim Messages As New List(Of String), Summary As DataTable = Nothing
+        Dim Windows As List(Of String) = RunSearching(Of Forms.AnnualSummaryForm)("GAK", Messages, Sub(Window)
+                                                                                             GetType(Forms.AnnualSummaryForm).GetMethod("Año2ButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                                                             Summary = CType(Window.Controls.Find("ResultpivotGridControl", True).Single(), DevExpress.XtraPivotGrid.PivotGridControl).DataSource
+                                                                                         End Sub)
         Assert.Equal({"AnnualSummaryForm"}, Windows)
         Assert.Empty(Messages)
         Dim Month As DataRow = Assert.Single(Summary.Rows.Cast(Of DataRow)())
         Assert.Equal(Now.Year & " Marzo 2 174", String.Format("{0} {1} {2} {3}", CInt(Month("Anio")), Month("Mes"), Month("Comprobantes"), CInt(Month("Total"))))
+    End Sub
+
+    ''' <summary>SINF_GRUPOS' monthly window and its search, pressed on this month as the window opens: the month's documents of the master book, listed.</summary>
+    <Fact>
+    Public Sub The_monthly_window_option_lists_the_months_documents()
+        ' The module's rights (the window's origins); a grouping of the customers; two documents this month, one the month before.
+        Call New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyGuardataPermissions()
+        Dim Book As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA(), Config As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = LORVAVEX.EVRERA.GLOBAL.CONFIG
+        Dim Spanish As Globalization.CultureInfo = Globalization.CultureInfo.GetCultureInfo("es-MX"), Before As Date = Now.AddMonths(-1)
+        Dim Month As Func(Of Date, String) = Function(d) Spanish.TextInfo.ToTitleCase(Spanish.DateTimeFormat.GetMonthName(d.Month))
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Nombre, Origen) VALUES (1, 1, 'Ventas', 'Clientes')", Book.GetHeaderTableName("gAgrupaciones")), Config.SystemConnectionString)
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Serie, Folio, UUID, AgrupacionId, Moneda, Subtotal, Iva, Total, Cancelado) VALUES " &
+            "(1, 1, {1}, '{2}', 'Clientes', 'I', 'A', '1', 'U1', 1, 'MXN', 100, 16, 116, 0), (2, 2, {1}, '{2}', 'Clientes', 'I', 'A', '2', 'U2', 1, 'MXN', 50, 8, 58, 0), (3, 3, {3}, '{4}', 'Clientes', 'I', 'A', '3', 'U3', 1, 'MXN', 1, 1, 1, 0)",
+            Book.GetHeaderTableName("gMaestra"), Now.Year, Month(Now), Before.Year, Month(Before)), Config.SystemConnectionString)
+        Dim Messages As New List(Of String), Listed As IEnumerable(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo) = Nothing
+        RunSearching(Of Forms.GuardataImportForm)("SINF_GRUPOS", Messages, Sub(Window)
+                                                                               ' Its first activation, as the user's click on the loaded window gives it (under Xvfb one came while it loaded, and was let pass).
+                                                                               Window.bStart = True
+                                                                               GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {EventArgs.Empty})
+                                                                               GetType(Forms.GuardataImportForm).GetMethod("SearchSimpleButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                                               Listed = CType(Window.Controls.Find("ImportGrid2Control1", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
+                                                                           End Sub, Config.SystemConnectionString)
+        Assert.Empty(Messages)
+        Assert.Equal({"1", "2"}, Listed.Select(Function(Document) Document.Folio).OrderBy(Function(Folio) Folio))
     End Sub
 
     ''' <summary>The annual sales and purchases reports, found under the names the installer saved them by: each asks its questions.</summary>
@@ -116,6 +151,14 @@ Public Class MenuOptionTests
             Run("GBH")
             Assert.Equal({"xEBR230013", "xEBR230013"}, Closer.Windows)
         End Using
+    End Sub
+
+    ''' <summary>GBG's report query: the procedure the installer creates for it reads the master book's table.</summary>
+    <Fact>
+    Public Sub The_annual_sales_reports_procedure_reads_the_master_books_table()
+        Dim Maestra As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
+        Dim Text As String = CStr(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar("SELECT ROUTINE_DEFINITION FROM INFORMATION_SCHEMA.ROUTINES WHERE ROUTINE_NAME = 'spgReportesGetVentasAnualesReportAddIn'", LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))
+        Assert.Matches("FROM\s+\[" & Maestra & "\]", Text)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
