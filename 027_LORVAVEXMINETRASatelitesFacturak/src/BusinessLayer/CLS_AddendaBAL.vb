@@ -1409,7 +1409,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "Comprobantes CFDI"
             Fld.Documentation = "Comprobante"
             Fld.FieldName = "RFC"
-            Fld.FieldType = "string"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = True
             Fld.Length = 20
             Fld.Letter = String.Empty
@@ -1429,7 +1429,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "RFC Emisor"
             Fld.Documentation = "RFC Del Emisor"
             Fld.FieldName = "RFCEmisor"
-            Fld.FieldType = "string"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = True
             Fld.Length = 60
             Fld.Letter = String.Empty
@@ -1449,7 +1449,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "Serie y folio del Documento"
             Fld.Documentation = "Folio con Serie del CFDI"
             Fld.FieldName = "SerieFolioDocto"
-            Fld.FieldType = "varchar"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = True
             Fld.Length = 50
             Fld.Letter = String.Empty
@@ -1467,7 +1467,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "XML del Documento"
             Fld.Documentation = "Archivo XML del Documento"
             Fld.FieldName = "PDF"
-            Fld.FieldType = "string"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = True
             Fld.Length = 1000
             Fld.Letter = String.Empty
@@ -1485,7 +1485,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "Cliente"
             Fld.Documentation = "Clave del Cliente"
             Fld.FieldName = "Cliente"
-            Fld.FieldType = "varchar"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = False
             Fld.Length = 50
             Fld.Letter = "(*)"
@@ -1503,7 +1503,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "Razon Social"
             Fld.Documentation = "Razon Social"
             Fld.FieldName = "RazonSocial"
-            Fld.FieldType = "varchar"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = False
             Fld.Length = 50
             Fld.Letter = "(*)"
@@ -1521,7 +1521,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "Plazo de Credito"
             Fld.Documentation = "Plazo de Credito"
             Fld.FieldName = "PlazoCredito"
-            Fld.FieldType = "varchar"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = False
             Fld.Length = 50
             Fld.Letter = "(dia)"
@@ -1539,7 +1539,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "RFC"
             Fld.Documentation = "RFC"
             Fld.FieldName = "rfcReceptor"
-            Fld.FieldType = "varchar"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = False
             Fld.Length = 50
             Fld.Letter = "(*)"
@@ -1558,7 +1558,7 @@ Public Class CLS_AddendaBAL
             Fld.Description = "Tipo de Documento"
             Fld.Documentation = "Tipo de Documento del Receptor"
             Fld.FieldName = "Documentos"
-            Fld.FieldType = "datetime"
+            Fld.FieldType = "TEXTO"
             Fld.isMandatory = False
             Fld.Length = 50
             Fld.Letter = "(*)"

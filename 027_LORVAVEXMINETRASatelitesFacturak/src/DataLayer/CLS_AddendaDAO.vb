@@ -391,7 +391,7 @@ Namespace DataLayer
 				' Only the XML file column of the header table is changed. The statement acts on
 				' every template row at once and is not part of any transaction with the other
 				' methods.
-				sqlCommand = $"ALTER TABLE {HeaderTable} CHANGE {Facturak.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML} TEXT NULLABLE"
+				sqlCommand = $"ALTER TABLE {HeaderTable} ALTER COLUMN {Facturak.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML} TEXT NULL"
 				SqlHelper.ExecuteNonQuery(sqlCommand, ConnectionString)
 
 			Catch ex As Exception

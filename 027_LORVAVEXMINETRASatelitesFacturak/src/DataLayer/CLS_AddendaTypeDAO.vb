@@ -5,12 +5,12 @@ Namespace DataLayer
     Public Class CLS_AddendaTypeDAO
         Inherits CLS_BaseDataObject
         ' Constants this class reads whose declarations the first commit lacks (each named for what it holds).
-        Private Const Cte_Code As String = "Cte_Code"
-        Private Const Cte_Description As String = "Cte_Description"
-        Private Const Cte_Id As String = "Cte_Id"
-        Private Const Cte_Mask_And As String = "Cte_Mask_And"
-        Private Const Cte_Mask_And_String As String = "Cte_Mask_And_String"
-        Private Const Cte_ReturnExceptionMessage As String = "Cte_ReturnExceptionMessage"
+        Private Const Cte_Code As String = "code"
+        Private Const Cte_Description As String = "description"
+        Private Const Cte_Id As String = "Num_Doc"
+        Private Const Cte_Mask_And As String = " AND {0}={1}"
+        Private Const Cte_Mask_And_String As String = " AND {0}='{1}'"
+        Private Const Cte_ReturnExceptionMessage As String = "Ocurrió un problema al guardar el tipo de addenda, {0}"
         Public Const BookName As String = "efact_AddendaType"
 
         Public Function Insert(ByVal AddendaTypeInfo As CLS_AddendaTypeInfo) As Integer
