@@ -777,3 +777,17 @@ CREATE TABLE [EmailTemplate_Sist] (
     [Body] NVARCHAR(4000) NULL, [ProgramSec] NVARCHAR(4000) NULL, [IdSec] INT NULL, [SendViaWebService] BIT NULL
 )
 GO
+
+-- The mail templates' book cf_tb_mail_template (Facturak's CLS_MailTemplateDAO, one template per receipt type, written by
+-- the installers' VerifyDefaultTemplatesCfg): the fixed columns and the columns the data class reads and writes, which
+-- its CheckFields adds only where cf_tb_fields registers the book.
+CREATE TABLE [cf_tb_mail_template] (
+    [CVE_ENC] INT NULL, [CVE_BLOQ] INT NULL, [Num_Doc] INT NOT NULL PRIMARY KEY, [FHA_ALTA] DATETIME NULL, [FHA_CAMBIO] DATETIME NULL,
+    [USUARIO] NVARCHAR(50) NULL, [ULTIMOUSR] NVARCHAR(50) NULL, [ACTUALIZADO] BIT NULL, [NUMDOCPADRE] INT NULL, [BLQPADRE] INT NULL,
+    [CONT_ENC] INT NULL, [Dato_Id] INT NULL, [Assem_Status] INT NOT NULL DEFAULT 0, [Id] AS ([Num_Doc]),
+    [cf_tb_mail_template_Id] AS ([Num_Doc]), [Doc_Cve_Doc] AS ([Num_Doc]), [Bok_Cve_Bol] AS ([CVE_BLOQ]),
+    [Id_Mail_Template] INT NULL, [Operation_Type] INT NULL, [DisplayName] NVARCHAR(100) NULL, [Email] NVARCHAR(150) NULL,
+    [Subject] NVARCHAR(200) NULL, [Body] NVARCHAR(MAX) NULL, [Send_Pdf_File] INT NULL, [Send_Xml_File] INT NULL,
+    [Send_By_WebService] INT NULL, [Send_By_Outlook] INT NULL, [Send_Id_Report] INT NULL
+)
+GO
