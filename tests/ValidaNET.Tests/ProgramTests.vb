@@ -16,15 +16,19 @@ Public Class ProgramTests
 
     ''' <summary>
     ''' The installer's books all stand after the first run, and once after a second, the certificates' book with its
-    ''' columns, and it gets past the print templates: their data class finds their book under its own name and the
-    ''' book has the columns that class writes. (It stops after them at the addendas' XML column: see README.)
+    ''' columns, the print templates' book with the columns their data class writes, the addendas' XML column made TEXT,
+    ''' the default addenda types and mail templates once; it runs on to the basic reports' procedures (see README).
     ''' </summary>
     <Fact>
     Public Sub CHKAUTO_installs_the_books_once_and_reports_its_progress()
         Using StandIn As New SqlServerStandIn()
             CheckProject(StandIn)
             WriteConfig(StandIn, Program)
-            Assert.Contains("[PROGRESS]100", RunChkAuto())
+            Dim First As String = RunChkAuto()
+            Assert.Contains("[PROGRESS]100", First)
+            ' Its one error is the basic reports' procedures' step, whose procedure name, script marker and message are
+            ' hidden text (see README): every step before it has run.
+            Assert.EndsWith("[ERROR]:CLS_ChkValidaNet.ExecuteAssemblyBookStructure: ", First)
             RunChkAuto()
             Using Connection As New Data.SqlClient.SqlConnection(StandIn.ConnectionString("System")),
                   Twice As New Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM (SELECT [Name] FROM CONF_BLOQ GROUP BY [Name] HAVING COUNT(*) > 1) AS T", Connection),
@@ -38,6 +42,19 @@ Public Class ProgramTests
                 Dim PrintTemplates As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = StandIn.ConnectionString("System")}.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.CLS_PrintTemplateDAO.BookName)
                 Using Columns As New Data.SqlClient.SqlCommand(String.Format("SELECT COUNT(TemplateName) + COUNT(ReportName) + COUNT(ReportType) + COUNT(Report) FROM [{0}]", PrintTemplates), Connection)
                     Assert.Equal(0, CInt(Columns.ExecuteScalar()))
+                End Using
+                Dim Maestra As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = StandIn.ConnectionString("System")}
+                Using XmlColumn As New Data.SqlClient.SqlCommand("SELECT DATA_TYPE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @Table AND COLUMN_NAME = @Column", Connection),
+                      Types As New Data.SqlClient.SqlCommand(String.Format("SELECT COUNT(DISTINCT [code]) * 100 + COUNT(*) FROM [{0}]", Maestra.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_AddendaTypeDAO.BookName)), Connection),
+                      Templates As New Data.SqlClient.SqlCommand("SELECT COUNT(DISTINCT [Operation_Type]) * 100 + COUNT(*) FROM [cf_tb_mail_template]", Connection)
+                    XmlColumn.Parameters.AddWithValue("@Table", Maestra.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_AddendaDAO.BookName))
+                    XmlColumn.Parameters.AddWithValue("@Column", LORVAVEX.MINETRA.Satelites.Facturak.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML)
+                    Assert.Equal("text", Convert.ToString(XmlColumn.ExecuteScalar()), ignoreCase:=True)
+                    ' The twelve types the satellite's addenda classes name, once each.
+                    Assert.Equal(1212, CInt(Types.ExecuteScalar()))
+                    ' One mail template a receipt type, once each.
+                    Dim Written As Integer = CInt(Templates.ExecuteScalar())
+                    Assert.True(Written > 0 AndAlso Written Mod 101 = 0, Written.ToString())
                 End Using
             End Using
         End Using
