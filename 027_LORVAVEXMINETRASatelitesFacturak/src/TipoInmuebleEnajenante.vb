@@ -24,7 +24,7 @@ Public Class TipoInmuebleEnajenante
             cl_field.Coord_Y = 25
             cl_field.Description = "Id Inmueble"
             cl_field.FieldName = "Id Inmueble"
-            cl_field.FieldType = "System.String"
+            cl_field.FieldType = "TEXTO"
             cl_field.Hide = False
             cl_field.Length = 100
             cl_field.isMandatory = True
@@ -40,7 +40,7 @@ Public Class TipoInmuebleEnajenante
             cl_field.Coord_Y = 45
             cl_field.Description = "Tipo Inmueble"
             cl_field.FieldName = "Tipo Inmueble"
-            cl_field.FieldType = "System.String"
+            cl_field.FieldType = "TEXTO"
             cl_field.Hide = False
             cl_field.Length = 100
             cl_field.isMandatory = False
