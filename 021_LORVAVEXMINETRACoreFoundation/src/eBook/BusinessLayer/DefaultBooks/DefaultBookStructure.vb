@@ -6,7 +6,8 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace eBook.BusinessLayer.DefaultBooks
     ''' <summary>
     ''' The structure of a default book whose fields are all header fields: the book (its header
-    ''' table named as the book), and its template with the fields stacked 20 apart in tab order.
+    ''' table named as the book, a space as _, since the satellites' SQL names it unbracketed), and its
+    ''' template with the fields stacked 20 apart in tab order.
     ''' The satellites build their own books' structures through it too.
     ''' </summary>
     Public Module DefaultBookStructure
@@ -61,7 +62,7 @@ Namespace eBook.BusinessLayer.DefaultBooks
                 .InitialFolio = 1,
                 .LastUser = LORVAVEX.EVRERA.[GLOBAL].gUsuario?.Login,
                 .Name = BookName,
-                .HeaderTableName = BookName,
+                .HeaderTableName = BookName.Replace(" "c, "_"c),
                 .Description = Description,
                 .Status = CLS_BookInfo.eStatus.Active}
 
