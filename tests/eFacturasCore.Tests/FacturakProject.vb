@@ -3,8 +3,8 @@ Imports LORVAVEX.EVRERA
 ''' <summary>
 ''' A project whose databases are the SQL Server stand-in's, checked as the satellite installer
 ''' checks a new project, with the books of eFacturas' installer (CLS_eFacturacion) made twice by
-''' CoreFoundation's base install. (CLS_eFacturacion's own steps after it pass the certificates' table and
-''' stop at the receipt types' default types, the payment receipt's report attachment: see the README.)
+''' CoreFoundation's base install. (CLS_eFacturacion run whole stops at the clients' accounts column: see
+''' WholeInstallerTests and the README.)
 ''' </summary>
 Public Class FacturakProject
     Implements IDisposable

@@ -48,3 +48,33 @@ Public Class InstallerTests
         Assert.True(Types.Find(Function(t) t.Descripcion = "Recibos de Pago").Id > 0)
     End Sub
 End Class
+
+''' <summary>
+''' eFacturas' installer (CLS_eFacturacion) run whole on a new project: it changes the addendas' XML column, seeds
+''' the notaries' property types and writes the collection statuses, and stops at the clients' accounts (see README).
+''' </summary>
+Public Class WholeInstallerTests
+    Implements IClassFixture(Of FacturakProject)
+
+    Private ReadOnly Project As FacturakProject
+
+    Public Sub New(ByVal Project As FacturakProject)
+        Me.Project = Project
+    End Sub
+
+    <Fact>
+    Public Sub TheInstallerRunsOnToTheClientsAccounts()
+        Dim Stop_ = Record.Exception(Sub() Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion().ExecuteAssemblyBookStructure())
+        Assert.StartsWith("CLS_eFacturacion.ExecuteAssemblyBookStructure: Invalid column name 'CtaContable'.", Stop_.Message)
+        Dim Maestra As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Project.ConnectionString}
+        Using Connection As New Data.SqlClient.SqlConnection(Project.ConnectionString),
+              XmlColumn As New Data.SqlClient.SqlCommand("SELECT DATA_TYPE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @Table AND COLUMN_NAME = @Column", Connection)
+            XmlColumn.Parameters.AddWithValue("@Table", Maestra.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_AddendaDAO.BookName))
+            XmlColumn.Parameters.AddWithValue("@Column", LORVAVEX.MINETRA.Satelites.Facturak.BookDomainsIn.CAMPO_ADDENDAARCHIVOXML)
+            Connection.Open()
+            Assert.Equal("text", Convert.ToString(XmlColumn.ExecuteScalar()), ignoreCase:=True)
+        End Using
+        Assert.Equal(5, CInt(Project.Scalar(String.Format("SELECT COUNT([Id Inmueble]) FROM [{0}]", Maestra.GetHeaderTableName(New LORVAVEX.MINETRA.Satelites.Facturak.TipoInmuebleEnajenante().m_BookName)))))
+        Assert.NotEqual(0, CInt(Project.Scalar(String.Format("SELECT COUNT([Name]) FROM [{0}]", Maestra.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.CLS_EstatusCobranzaDAL.m_BookNamePrefix)))))
+    End Sub
+End Class
