@@ -1,6 +1,9 @@
 Imports LORVAVEX.MINETRA.Satelites.CancelaNET.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.CancelaNET.EntityObjects
 
+' The jobs share the programs' global configuration (LORVAVEX.EVRERA.GLOBAL), so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' CancelaNET's library: its installer makes its books on a checked project and keeps them; a CFDI
 ''' of a mass cancellation is stored with what the SAT and the PAC answered, or why they could not

@@ -2,6 +2,9 @@ Imports System.Collections.ObjectModel
 Imports System.Reflection
 Imports Microsoft.VisualBasic.ApplicationServices
 
+' The jobs share the programs' global configuration (LORVAVEX.EVRERA.GLOBAL), so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The start: its command-line file (ValidarParametrosStartUP) and the check that the project's
 ''' databases answer before the program goes on (DatabaseHelpers.ValidateConnectionStrings).

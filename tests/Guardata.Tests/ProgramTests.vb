@@ -1,4 +1,7 @@
-﻿''' <summary>
+﻿' The jobs share the programs' global configuration (LORVAVEX.EVRERA.GLOBAL), so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
 ''' Guardata.exe &lt;login&gt; &lt;password&gt; CHKAUTO, as the satellite installer of its host starts it: Guardata's
 ''' installer (CLS_Guardata's book structure) runs on the project and tells the host its progress or its error.
 ''' On a checked project it makes Guardata's books, then tells the error of its report scripts, hidden strings (README).
