@@ -10,8 +10,8 @@ namespace AuditaNET.Tests
 {
     /// <summary>
     /// The installed program with what the installer adds after its books: the general configuration, the import's
-    /// field equivalences (gFieldsImport from EquivalenciasGuardata.csv) and the report procedures (the catalogues'
-    /// SP_BulkInsertToTables among them).
+    /// field equivalences (gFieldsImport from EquivalenciasGuardata.csv), the report procedures (the catalogues'
+    /// SP_BulkInsertToTables among them) and the SAT payments books' added columns.
     /// </summary>
     public sealed class ImportJobProgram : InstalledProgram
     {
@@ -20,6 +20,7 @@ namespace AuditaNET.Tests
             new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().Save(new SATProcessCore.EntityObjects.CLS_GeneralConfig_Info { OutputPath = "" });
             new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Importacion.CLS_FieldsImport_BAL().ImportarCSV();
             new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_Reports_BAL().VerifyDefaultProcedures();
+            new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_ComplementosPagosSATBAL().AlterFieldsPagos();
         }
     }
 
@@ -27,9 +28,9 @@ namespace AuditaNET.Tests
     public class ImportJobTests : IClassFixture<ImportJobProgram>
     {
         private const string Uuid33 = "AAAAAAAA-3333-4333-8333-000000000033";
-        private const string Uuid40 = "BBBBBBBB-4444-4444-8444-000000000040";
+        internal const string Uuid40 = "BBBBBBBB-4444-4444-8444-000000000040";
         private const string Client = "CLI010101AAA";
-        private const string Supplier = "PRO010101BBB";
+        internal const string Supplier = "PRO010101BBB";
         private readonly ImportJobProgram program;
 
         public ImportJobTests(ImportJobProgram program)
@@ -70,7 +71,7 @@ namespace AuditaNET.Tests
         }
 
         /// <summary>Runs ANRI with its parameters as the program's command line gives them, closing any message it shows.</summary>
-        private List<string> RunANRI(params string[] parameters)
+        internal List<string> RunANRI(params string[] parameters)
         {
             var shown = new List<string>();
             AuditaNETTests.Within(300, () =>
@@ -106,7 +107,7 @@ namespace AuditaNET.Tests
             }
         }
 
-        private List<string> Column(string statement, params object[] values)
+        internal List<string> Column(string statement, params object[] values)
         {
             return program.Sql(statement, values).Rows.Cast<System.Data.DataRow>().Select(r => r[0].ToString()).ToList();
         }
@@ -140,6 +141,55 @@ namespace AuditaNET.Tests
             var shown = RunANRI(folder, "1", "1", "1", "0", "0", "0", "0", "0", "0");
 
             Assert.Contains(shown, s => s.StartsWith("xANC710010: ") && s.Contains("No se encontraron archivos XML"));
+        }
+    }
+
+    /// <summary>ANRI on a folder holding a payments CFDI, on a program of its own so that the SAT books of ImportJobTests' folders stay as they import them.</summary>
+    public class PaymentImportJobTests : IClassFixture<ImportJobProgram>
+    {
+        private const string UuidPago = "CCCCCCCC-5555-4555-8555-000000000020";
+        private readonly ImportJobProgram program;
+        private readonly ImportJobTests import;
+
+        public PaymentImportJobTests(ImportJobProgram program)
+        {
+            this.program = program;
+            import = new ImportJobTests(program);
+        }
+
+        /// <summary>A CFDI 4.0 of type P whose Pagos 2.0 complement pays the 4.0 invoice in full.</summary>
+        private static string CfdiPago()
+        {
+            return "<?xml version=\"1.0\" encoding=\"UTF-8\"?>" +
+                "<cfdi:Comprobante xmlns:cfdi=\"http://www.sat.gob.mx/cfd/4\" xmlns:pago20=\"http://www.sat.gob.mx/Pagos20\" xmlns:tfd=\"http://www.sat.gob.mx/TimbreFiscalDigital\" Version=\"4.0\" Serie=\"P\" Folio=\"20\" " +
+                "Fecha=\"2024-01-20T12:00:00\" NoCertificado=\"00001000000400000001\" SubTotal=\"0\" Moneda=\"XXX\" Total=\"0\" TipoDeComprobante=\"P\" " +
+                "Exportacion=\"01\" LugarExpedicion=\"01000\" Sello=\"c2VsbG8=\" Certificado=\"Y2VydA==\">" +
+                "<cfdi:Emisor Rfc=\"" + ImportJobTests.Supplier + "\" Nombre=\"Proveedor Uno\" RegimenFiscal=\"601\"/>" +
+                "<cfdi:Receptor Rfc=\"" + InstalledProgram.Rfc + "\" Nombre=\"Demo\" DomicilioFiscalReceptor=\"01000\" RegimenFiscalReceptor=\"601\" UsoCFDI=\"CP01\"/>" +
+                "<cfdi:Conceptos><cfdi:Concepto ClaveProdServ=\"84111506\" Cantidad=\"1\" ClaveUnidad=\"ACT\" Descripcion=\"Pago\" ValorUnitario=\"0\" Importe=\"0\" ObjetoImp=\"01\"/></cfdi:Conceptos>" +
+                "<cfdi:Complemento><pago20:Pagos Version=\"2.0\"><pago20:Totales MontoTotalPagos=\"232.00\"/>" +
+                "<pago20:Pago FechaPago=\"2024-01-20T12:00:00\" FormaDePagoP=\"03\" MonedaP=\"MXN\" TipoCambioP=\"1\" Monto=\"232.00\">" +
+                "<pago20:DoctoRelacionado IdDocumento=\"" + ImportJobTests.Uuid40 + "\" Serie=\"B\" Folio=\"40\" MonedaDR=\"MXN\" EquivalenciaDR=\"1\" NumParcialidad=\"1\" " +
+                "ImpSaldoAnt=\"232.00\" ImpPagado=\"232.00\" ImpSaldoInsoluto=\"0.00\" ObjetoImpDR=\"01\"/></pago20:Pago></pago20:Pagos>" +
+                "<tfd:TimbreFiscalDigital Version=\"1.1\" UUID=\"" + UuidPago + "\" FechaTimbrado=\"2024-01-20T12:01:00\" RfcProvCertif=\"SAT970701NN3\" " +
+                "SelloCFD=\"c2VsbG8=\" NoCertificadoSAT=\"00001000000500000000\" SelloSAT=\"c2F0\"/></cfdi:Complemento></cfdi:Comprobante>";
+        }
+
+        [Fact]
+        public void ANRI_ImportsAPaymentCfdiIntoTheSatPaymentsBooks()
+        {
+            string folder = Path.Combine(program.Db.Folder, "pagos");
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, UuidPago + ".xml"), CfdiPago());
+
+            // overwrite, keep the files, no catalogues, start at once
+            import.RunANRI(folder, "1", "1", "0", "0", "0", "0", "0", "0", "1");
+
+            // the payment hangs from the payment CFDI's master row, the related document (the 4.0 invoice) from the payment
+            string payment = string.Format("FROM gMaestraSAT M JOIN [{0}] P ON P.OperacionIdSAT = M.NUM_DOC", program.Table("ComplementosPagosPagoSAT"));
+            Assert.Equal(new[] { "232.00" }, import.Column("SELECT P.MontoSAT " + payment + " WHERE M.UUIDSAT = '{0}'", UuidPago));
+            Assert.Equal(new[] { ImportJobTests.Uuid40 }, import.Column("SELECT D.IdDocumentoSAT " + payment + " JOIN [{0}] D ON D.OperacionIdSAT = P.NUM_DOC WHERE M.UUIDSAT = '{1}'",
+                program.Table("ComplementosPagosDoctoRelacionadoSAT"), UuidPago));
         }
     }
 }

@@ -5,8 +5,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 {
     /// <summary>
     /// The SAT loader's in-memory books, written from CLS_LoaderDataSet's pieces: each table holds the columns that
-    /// its loaders fill and select on (the books' key and audit columns typed as 007's payment tables type them, the
-    /// others text, as the bulk copy converts them into the book's columns).
+    /// its loaders fill and select on (the books' key and audit columns and the payment date typed as 007's payment
+    /// tables type them, the others text, as the bulk copy converts them into the book's columns).
     /// </summary>
     public partial class CLS_SchemaTables
     {
@@ -16,7 +16,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             DataSet ds = new DataSet("StructureGenericDataset");
             ds.Tables.AddRange(new DataTable[]
             {
-                Table("gMaestra", "CVE_BLOQ NUM_DOC FHA_ALTA FHA_CAMBIO USUARIO ULTIMOUSR ACTUALIZADO NUMDOCPADRE BLQPADRE CONT_ENC Serie Version TipoComprobante Folio Xml FechaTimbrado FechaFacturacion RFCEmisor RFCReceptor Subtotal Total Descuento UUID Iva RazonSocialEmisor RazonSocialReceptor Anio Mes Moneda TipoCambio FormaDePago MetodoDePago LugarExpedicion Origen AgrupacionId IsValid Estatus Cancelado ISHPorcentaje ISHImporte CVE_ENC"),
+                Table("gMaestra", "CVE_BLOQ NUM_DOC FHA_ALTA FHA_CAMBIO USUARIO ULTIMOUSR ACTUALIZADO NUMDOCPADRE BLQPADRE CONT_ENC Serie Version TipoComprobante Folio Xml FechaTimbrado FechaFacturacion RFCEmisor RFCReceptor Subtotal Total Descuento UUID Iva RazonSocialEmisor RazonSocialReceptor Anio Mes Moneda TipoCambio FormaDePago MetodoDePago LugarExpedicion Origen AgrupacionId IsValid Estatus Cancelado ISHPorcentaje ISHImporte FechaPago MontoPago CVE_ENC"),
                 Table("gComprobanteENC", "CVE_BLOQ NUM_DOC FHA_ALTA FHA_CAMBIO USUARIO ULTIMOUSR ACTUALIZADO NUMDOCPADRE BLQPADRE CONT_ENC CondicionesDePago Descuento EmisorCalle EmisorCodigoPostal EmisorColonia EmisorEstado EmisorMunicipio EmisorNoExterior EmisorPais EmisorRazonSocial EmisorRFC FormaDePago NoCertificado ReceptorCalle ReceptorCodigoPostal ReceptorColonia ReceptorEstado ReceptorMunicipio ReceptorNoExterior ReceptorPais ReceptorRazonSocial ReceptorRFC Serie Folio Confirmacion TipoRelacion CfdiRelacionadoUUID ReceptorResidenciafiscal ReceptorNumRegIdTrib ReceptorUsoCFDI FechaTimbrado UUID IdgMaestra Iva Subtotal Total Periodicidad Meses Anio EmisorFacAtrAdquirente Exportacion DomicilioFiscalReceptor RegimenFiscalReceptor SelloCFD Sello CVE_ENC"),
                 Table("gComprobanteDET", "CVE_BLOQ NUM_DOC FHA_ALTA FHA_CAMBIO ACTUALIZADO USUARIO CONT_ENC Descripcion noIdentificacion unidad ClaveProducto ClaveProdServ ClaveUnidad TrasladoImpuesto TrasladoTipoFactor RetencionImpuesto RetencionTipoFactor Cantidad Importe valorUnitario DescuentoConcepto TrasladoBase TrasladoTasaoCuota TrasladoImporte IvaTraslado IEPSTraslado RetencionBase RetencionTasaoCuota RetencionImporte ObjetoImp ClaveGuidDet idDet"),
                 Table("ImpuestosTraslados", "CVE_ENC CVE_BLOQ NUM_DOC FHA_ALTA FHA_CAMBIO USUARIO ULTIMOUSR ACTUALIZADO NUMDOCPADRE BLQPADRE CONT_ENC impuesto tipoFactor IdComprobante tasa importe Base"),
@@ -98,7 +98,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         type = typeof(int); break;
                     case "OperacionId":
                         type = typeof(double); break;
-                    case "FHA_ALTA": case "FHA_CAMBIO":
+                    case "FHA_ALTA": case "FHA_CAMBIO": case "FechaPago":
                         type = typeof(DateTime); break;
                     case "ACTUALIZADO": case "IsValid":
                         type = typeof(bool); break;
