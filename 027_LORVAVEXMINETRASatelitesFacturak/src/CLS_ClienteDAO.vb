@@ -217,7 +217,7 @@ Public Class CLS_ClienteDAO
             lista.Add(New CLS_FieldValues("ClaveProveedor", ClienteInfo.ClaveProveedor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             lista.Add(New CLS_FieldValues("ControlInterno", ClienteInfo.ControlInterno, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             lista.Add(New CLS_FieldValues("ClaveCliente", ClienteInfo.ClaveCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-            lista.Add(New CLS_FieldValues("CtaContable", ClienteInfo.CveCtaContable, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+            lista.Add(New CLS_FieldValues(CLS_ClienteInfo.FieldName.CveCtaContable, ClienteInfo.CveCtaContable, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
             ' An empty remoteConnection inserts through the default connection. Any other value
             ' inserts into that database instead.
@@ -308,7 +308,7 @@ Public Class CLS_ClienteDAO
             lista.Add(New CLS_FieldValues("ClaveProveedor", ClienteInfo.ClaveProveedor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             lista.Add(New CLS_FieldValues("ControlInterno", ClienteInfo.ControlInterno, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             lista.Add(New CLS_FieldValues("ClaveCliente", ClienteInfo.ClaveCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-            lista.Add(New CLS_FieldValues("CtaContable", ClienteInfo.CveCtaContable, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+            lista.Add(New CLS_FieldValues(CLS_ClienteInfo.FieldName.CveCtaContable, ClienteInfo.CveCtaContable, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
             ' An empty remoteConnection selects the overload that uses the default connection. Any
             ' other value sends the update to that database.
@@ -365,9 +365,9 @@ Public Class CLS_ClienteDAO
                     Cliente.Observaciones = resultados.Rows(0)("Observaciones").ToString.Trim
                     Cliente.ClaveCliente = resultados.Rows(0)("ClaveCliente").ToString.Trim
                     Cliente.ClaveProveedor = resultados.Rows(0)("ClaveProveedor").ToString.Trim
-                    ' ControlInterno is filled only when the table has a CtaContable column, and
+                    ' ControlInterno is filled only when the table has a CveCtaContable column, and
                     ' then from ClaveCliente. CveCtaContable is not read in this method.
-                    If resultados.Columns.Contains("CtaContable") = True Then
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) = True Then
                         Cliente.ControlInterno = resultados.Rows(0)("ClaveCliente").ToString.Trim
 
                     End If
@@ -388,7 +388,7 @@ Public Class CLS_ClienteDAO
     ''' <summary>
     ''' Local lookup by RFC; the table name comes from a new CLS_MAESTRA without a ConnectionString.
     ''' NumRegIdTrib, ResidenciaFiscal and UsoCFDI are required columns here, while CopiasFactura
-    ''' and CtaContable are optional.
+    ''' and CveCtaContable are optional.
     ''' </summary>
     Public Function GetClienteByRfc(ByVal Rfc As String) As CLS_ClienteInfo
         Dim resultados As New DataTable
@@ -438,8 +438,8 @@ Public Class CLS_ClienteDAO
                         Cliente.CopiasFactura = Val(resultados.Rows(0).Item("CopiasFactura").ToString.Trim)
                     End If
 
-                    If resultados.Columns.Contains("CtaContable") Then
-                        Cliente.CveCtaContable = resultados.Rows(0).Item("CtaContable").ToString.Trim
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) Then
+                        Cliente.CveCtaContable = resultados.Rows(0).Item(CLS_ClienteInfo.FieldName.CveCtaContable).ToString.Trim
                     End If
                     Cliente.UsoCFDI = resultados.Rows(0)("UsoCFDI").ToString.Trim
                 End If
@@ -514,8 +514,8 @@ Public Class CLS_ClienteDAO
                     Cliente.ControlInterno = resultados.Rows(0)("ControlInterno").ToString.Trim
                     Cliente.ClaveCliente = resultados.Rows(0)("ClaveCliente").ToString.Trim
 
-                    If resultados.Columns.Contains("CtaContable") Then
-                        Cliente.CveCtaContable = resultados.Rows(0).Item("CtaContable").ToString.Trim
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) Then
+                        Cliente.CveCtaContable = resultados.Rows(0).Item(CLS_ClienteInfo.FieldName.CveCtaContable).ToString.Trim
                     End If
 
 
@@ -578,8 +578,8 @@ Public Class CLS_ClienteDAO
                     Cliente.ControlInterno = resultados.Rows(0)("ControlInterno").ToString.Trim
                     Cliente.ClaveCliente = resultados.Rows(0)("ClaveCliente").ToString.Trim
 
-                    If resultados.Columns.Contains("CtaContable") Then
-                        Cliente.CveCtaContable = resultados.Rows(0).Item("CtaContable").ToString.Trim
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) Then
+                        Cliente.CveCtaContable = resultados.Rows(0).Item(CLS_ClienteInfo.FieldName.CveCtaContable).ToString.Trim
                     End If
                 End If
             End If
@@ -635,8 +635,8 @@ Public Class CLS_ClienteDAO
                         Cliente.CopiasFactura = Val(resultados.Rows(0).Item("CopiasFactura").ToString.Trim)
                     End If
 
-                    If resultados.Columns.Contains("CtaContable") Then
-                        Cliente.CveCtaContable = resultados.Rows(0).Item("CtaContable").ToString.Trim
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) Then
+                        Cliente.CveCtaContable = resultados.Rows(0).Item(CLS_ClienteInfo.FieldName.CveCtaContable).ToString.Trim
                     End If
 
 
@@ -857,7 +857,7 @@ Public Class CLS_ClienteDAO
     End Sub
 
     ''' <summary>
-    ''' Backfills CtaContable with ClaveCliente for every row whose CtaContable is the empty string.
+    ''' Backfills CveCtaContable with ClaveCliente for every row whose CveCtaContable is the empty string.
     ''' Rows where it is NULL do not satisfy = '' and are left as they are. Rows that already hold a
     ''' value are not touched, so running it again changes nothing further.
     ''' </summary>
@@ -868,7 +868,7 @@ Public Class CLS_ClienteDAO
             Dim TablaDatos As String
             TablaDatos = New CLS_MAESTRA().GetHeaderTableName("eClient")
             Tabla = TablaDatos
-            SQL = String.Format("UPDATE {0} SET CtaContable =ClaveCliente WHERE CtaContable = '' ", Tabla)
+            SQL = String.Format("UPDATE {0} SET {1} =ClaveCliente WHERE {1} = '' ", Tabla, CLS_ClienteInfo.FieldName.CveCtaContable)
             ExecuteNonQuery(SQL, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
@@ -923,8 +923,8 @@ Public Class CLS_ClienteDAO
                         Cliente.CopiasFactura = Val(resultados.Rows(0).Item("CopiasFactura").ToString.Trim)
                     End If
 
-                    If resultados.Columns.Contains("CtaContable") Then
-                        Cliente.CveCtaContable = resultados.Rows(0).Item("CtaContable").ToString.Trim
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) Then
+                        Cliente.CveCtaContable = resultados.Rows(0).Item(CLS_ClienteInfo.FieldName.CveCtaContable).ToString.Trim
                     End If
                     Cliente.UsoCFDI = resultados.Rows(0)("UsoCFDI").ToString.Trim
                 End If
@@ -981,8 +981,8 @@ Public Class CLS_ClienteDAO
                         Cliente.CopiasFactura = Val(resultados.Rows(0).Item("CopiasFactura").ToString.Trim)
                     End If
 
-                    If resultados.Columns.Contains("CtaContable") Then
-                        Cliente.CveCtaContable = resultados.Rows(0).Item("CtaContable").ToString.Trim
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) Then
+                        Cliente.CveCtaContable = resultados.Rows(0).Item(CLS_ClienteInfo.FieldName.CveCtaContable).ToString.Trim
                     End If
                     Cliente.UsoCFDI = resultados.Rows(0)("UsoCFDI").ToString.Trim
                 End If
@@ -1037,8 +1037,8 @@ Public Class CLS_ClienteDAO
                         Cliente.CopiasFactura = Val(resultados.Rows(0).Item("CopiasFactura").ToString.Trim)
                     End If
 
-                    If resultados.Columns.Contains("CtaContable") Then
-                        Cliente.CveCtaContable = resultados.Rows(0).Item("CtaContable").ToString.Trim
+                    If resultados.Columns.Contains(CLS_ClienteInfo.FieldName.CveCtaContable) Then
+                        Cliente.CveCtaContable = resultados.Rows(0).Item(CLS_ClienteInfo.FieldName.CveCtaContable).ToString.Trim
                     End If
                     Cliente.UsoCFDI = resultados.Rows(0)("UsoCFDI").ToString.Trim
                 End If

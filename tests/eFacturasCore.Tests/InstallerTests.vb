@@ -51,7 +51,8 @@ End Class
 
 ''' <summary>
 ''' eFacturas' installer (CLS_eFacturacion) run whole on a new project: it changes the addendas' XML column, seeds
-''' the notaries' property types and writes the collection statuses, and stops at the clients' accounts (see README).
+''' the notaries' property types, writes the collection statuses and the clients' accounts, and stops at the basic
+''' reports' procedures, whose names are hidden (see README).
 ''' </summary>
 Public Class WholeInstallerTests
     Implements IClassFixture(Of FacturakProject)
@@ -63,10 +64,14 @@ Public Class WholeInstallerTests
     End Sub
 
     <Fact>
-    Public Sub TheInstallerRunsOnToTheClientsAccounts()
+    Public Sub TheInstallerRunsOnToTheBasicReportsProcedures()
+        ' A client with a key and no ledger account yet: the clients' accounts step gives it its key as account.
+        Call New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client().Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {.RFC = "AAA010101AAA", .RazonSocial = "CLIENTE", .ClaveCliente = "C-0001"})
         Dim Stop_ = Record.Exception(Sub() Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion().ExecuteAssemblyBookStructure())
-        Assert.StartsWith("CLS_eFacturacion.ExecuteAssemblyBookStructure: Invalid column name 'CtaContable'.", Stop_.Message)
+        ' The basic reports' procedure step has its procedure name, actions and message empty in the first commit.
+        Assert.Equal("CLS_eFacturacion.ExecuteAssemblyBookStructure: ", Stop_.Message)
         Dim Maestra As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Project.ConnectionString}
+        Assert.Equal("C-0001", CStr(Project.Scalar(String.Format("SELECT [CveCtaContable] FROM [{0}] WHERE [ClaveCliente] = 'C-0001'", Maestra.GetHeaderTableName("eClient")))))
         Using Connection As New Data.SqlClient.SqlConnection(Project.ConnectionString),
               XmlColumn As New Data.SqlClient.SqlCommand("SELECT DATA_TYPE FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = @Table AND COLUMN_NAME = @Column", Connection)
             XmlColumn.Parameters.AddWithValue("@Table", Maestra.GetHeaderTableName(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_AddendaDAO.BookName))
