@@ -434,12 +434,12 @@ sealed class Executor
         var def = SqliteRewriter.Split(toks, open + 1, SqliteRewriter.Match(toks, open)).FirstOrDefault(d => d.Count > 0 && d[0].Text.Equals(column, StringComparison.OrdinalIgnoreCase));
         if (def == null) return;
         int from = toks.IndexOf(def[0]) + 1, to = TypeEnd(toks, from);
-        string text = Tok.Join(type.Take(TypeEnd(type, 0)));
+        string text = SqliteRewriter.TypeText(type.Take(TypeEnd(type, 0)).ToList());
         cmd.CommandText = "PRAGMA schema_version";
         long version = (long)cmd.ExecuteScalar();
         cmd.CommandText = "PRAGMA writable_schema = ON; UPDATE main.sqlite_master SET sql = @sql WHERE type = 'table' AND name = @t COLLATE NOCASE; " +
                           $"PRAGMA schema_version = {version + 1}; PRAGMA writable_schema = OFF";
-        cmd.Parameters.AddWithValue("@sql", sql[..toks[from].Pos] + System.Text.RegularExpressions.Regex.Replace(text, @"\(\s*MAX\s*\)", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase) + " " + sql[toks[to].Pos..]);
+        cmd.Parameters.AddWithValue("@sql", sql[..toks[from].Pos] + text + " " + sql[toks[to].Pos..]);
         cmd.ExecuteNonQuery();
     }
 

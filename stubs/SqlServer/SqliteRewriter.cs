@@ -422,7 +422,7 @@ sealed class SqliteRewriter
         return o;
     }
 
-    static string TypeText(List<Tok> type) =>
+    internal static string TypeText(List<Tok> type) =>
         string.Concat(type.Select(x => x.K == TK.Op ? x.Text : x.Text.ToUpperInvariant())).Replace("(MAX)", "");
 
     // ---- '+' between strings becomes '||' ----

@@ -165,7 +165,6 @@ namespace AuditaNET.Forms.SATProcess
             ImportBAL.PathXMLs = Path;
             ImportBAL.ProgressImport = 0;
             ImportBAL.WSSolicitudInfo = solicitud ?? new CLS_SolicitudInfo();
-            ImportTimer.Enabled = true;
             ImportTimer.Start();
             ImportBackgroundWorker.RunWorkerAsync();
         }

@@ -120,8 +120,9 @@ namespace DevExpress.XtraPivotGrid
         internal Cell FocusedCell()
         {
             var c = table.CurrentCell;
-            var cell = c == null ? null : CellAt(c.RowIndex, c.ColumnIndex);
-            for (int col = 0; cell == null && col < cells.GetLength(1); col++) cell = CellAt(c == null ? 0 : c.RowIndex, col);
+            int row = c == null ? 0 : c.RowIndex;
+            var cell = c == null ? null : CellAt(row, c.ColumnIndex);
+            for (int col = 0; cell == null && col < cells.GetLength(1); col++) cell = CellAt(row, col);
             return cell;
         }
 
