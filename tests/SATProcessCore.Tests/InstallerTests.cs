@@ -31,7 +31,13 @@ namespace SATProcessCore.Tests
 
         private string State() => string.Join("|",
             Count("SELECT COUNT(*) FROM EmailTemplate_Sist", "System"), Count("SELECT COUNT(*) FROM Notificaciones", "System"), Count("SELECT COUNT(*) FROM DocumentType", "System"),
-            Count("SELECT COUNT(*) FROM DBNIVMEN00", "Estuder"), Count("SELECT COUNT(*) FROM DBDBFILE01", "Estuder"), Count("SELECT COUNT(*) FROM RIBBON_CONFIG", "Estuder"));
+            Count("SELECT COUNT(*) FROM DBNIVMEN00", "Estuder"), Count("SELECT COUNT(*) FROM DBDBFILE01", "Estuder"), Count("SELECT COUNT(*) FROM RIBBON_CONFIG", "Estuder"), RibbonItems());
+
+        // The ribbon's items that sit in their group under the page "Centro de Descargas" (a top page) and point at SATProcess's menu option of their caption.
+        private int RibbonItems() => Count("SELECT COUNT(*) FROM RIBBON_CONFIG i JOIN RIBBON_CONFIG g ON g.FN_Id = i.FN_Parent_Id AND g.FN_ItemType = 1"
+            + " JOIN RIBBON_CONFIG p ON p.FN_Id = g.FN_Parent_Id AND p.FN_ItemType = 0 AND p.FN_Parent_Id = 0 AND p.FN_Name = N'Centro de Descargas'"
+            + " JOIN DBNIVMEN00 m ON m.Id = i.FN_ItemId AND m.Opcion00 = i.FN_Name AND m.ProgramCode00 = 'SATProcess' WHERE i.FN_ItemType = 2"
+            + " AND ((g.FN_Name = N'Operación' AND i.FN_Name IN (N'Nueva Descarga', N'Monitor de Descargas')) OR (g.FN_Name = N'Reportes' AND i.FN_Name IN (N'Cuadres Globales', N'Cuadre Diario')))", "Estuder");
 
         [Fact]
         public void Chk_CommitsTheTemplatesBodyMenuAndRibbon_AndASecondRunChangesNothing()
@@ -47,6 +53,7 @@ namespace SATProcessCore.Tests
                 foreach (string option in new[] { "INSTALL", "ANSH", "ANSI", "ANRQ", "CHK" })
                     Assert.Equal(1, Count("SELECT COUNT(*) FROM DBDBFILE01 WHERE ProgramCode = 'SATProcess' AND Param01 = '&USR &PASS " + option + "'", "Estuder"));
                 Assert.Equal(1, Count("SELECT COUNT(*) FROM RIBBON_CONFIG WHERE FN_Name = 'Centro de Descargas' AND FN_ItemType = 0", "Estuder"));
+                Assert.Equal(4, RibbonItems());
 
                 Assert.Equal(0, new ChkSATProcess().ExecuteAssemblyBookStructure());
                 Assert.Equal(first, State());

@@ -122,7 +122,7 @@ Namespace Estuder.DataLayer
         With RibbonConfigurationInfo
           Dim sqlText As String
           sqlText = "
-insert into RIBBON_CONFIG([FN_Parent_Id], [FN_Name], [FN_Order], [FN_ItemType], [FN_Code])
+insert into RIBBON_CONFIG([FN_Parent_Id], [FN_Name], [FN_Order], [FN_ItemType], [FN_Code]) output inserted.[FN_Id]
 "
           sqlText &= $"values({ .ParentId}, '{Replace( .Descripcion, "'", "''")}', { .Order}, { .ItemType}, '{Replace( .ProgramCode, "'", "''")}')
 "
@@ -137,11 +137,10 @@ insert into RIBBON_CONFIG([FN_Parent_Id], [FN_Name], [FN_Order], [FN_ItemType], 
 select FN_VisiblePantalla from PA_VISTA_PANTALLAS_AYUDA
 where FN_ProgramCode = @ProgramCode and FN_IdPantalla = @Opcion
 "
-      Using cn As New SqlConnection(Me.ConnectionString), cmd As New SqlCommand(sqlText, cn)
+      Using cmd As New SqlCommand(sqlText)
         cmd.Parameters.AddWithValue("@ProgramCode", Convert.ToString(ProgramCode))
         cmd.Parameters.AddWithValue("@Opcion", If(Opcion, DBNull.Value))
-        cn.Open()
-        Return cmd.ExecuteScalar()
+        Return SqlHelper.ExecuteScalar(cmd, Me.ConnectionString)
       End Using
     End Function
 
@@ -259,7 +258,7 @@ inner join [RIBBON_CONFIG] p on(p.[FN_Id] = e.[FN_Parent_Id]){vbCrLf}"
       Dim query As String = String.Empty
       query &= $"delete from [RIBBON_CONFIG] where [FN_Parent_Id] = {GroupId} and [FN_ItemType] != 0{vbCrLf}"
       query &= $" and [FN_ItemChildren] = 0{vbCrLf}"
-      query &= $" and [FN_Id] not in({flt_CurrentOptions}){vbCrLf}"
+      query &= $" and [FN_Name] not in({flt_CurrentOptions}){vbCrLf}"
       query &= ";"
 
       SqlHelper.ExecuteNonQuery(query, Me.ConnectionString)
