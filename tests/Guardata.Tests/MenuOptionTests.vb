@@ -119,7 +119,7 @@ Public Class MenuOptionTests
         Assert.Equal(Now.Year & " Marzo 2 174", String.Format("{0} {1} {2} {3}", CInt(Month("Anio")), Month("Mes"), Month("Comprobantes"), CInt(Month("Total"))))
     End Sub
 
-    ''' <summary>SINF_GRUPOS' monthly window and its search, pressed on this month as the window opens: the month's documents of the master book, listed.</summary>
+    ''' <summary>SINF_GRUPOS' monthly window and its search, pressed on this month as the window opens: the month's documents of the master book, listed; the window opens without a message and leaves its layouts under Temp beside the program, where it looks for them.</summary>
     <Fact>
     Public Sub The_monthly_window_option_lists_the_months_documents()
         ' The module's rights (the window's origins); a grouping of the customers; two documents this month, one the month before.
@@ -131,15 +131,25 @@ Public Class MenuOptionTests
         LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Anio, Mes, Origen, TipoComprobante, Serie, Folio, UUID, AgrupacionId, Moneda, Subtotal, Iva, Total, Cancelado) VALUES " &
             "(1, 1, {1}, '{2}', 'Clientes', 'I', 'A', '1', 'U1', 1, 'MXN', 100, 16, 116, 0), (2, 2, {1}, '{2}', 'Clientes', 'I', 'A', '2', 'U2', 1, 'MXN', 50, 8, 58, 0), (3, 3, {3}, '{4}', 'Clientes', 'I', 'A', '3', 'U3', 1, 'MXN', 1, 1, 1, 0)",
             Book.GetHeaderTableName("gMaestra"), Now.Year, Month(Now), Before.Year, Month(Before)), Config.SystemConnectionString)
+        ' Its layouts, kept beside the program (the test host's folder, where the test removes them before and after).
+        Dim Layouts As String() = {"Clientes", "Proveedores", "RecibosdeNómina"}.Select(Function(Origin) Path.Combine(Application.StartupPath, "Temp", "vxSYSALIX100013" & LORVAVEX.EVRERA.GLOBAL.gUsuario.Iniciales & Origin & ".xml")).ToArray()
+        Dim RemoveLayouts As Action = Sub() Array.ForEach(Layouts.Where(AddressOf File.Exists).ToArray(), AddressOf File.Delete)
+        RemoveLayouts()
         Dim Messages As New List(Of String), Listed As IEnumerable(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo) = Nothing
-        RunSearching(Of Forms.GuardataImportForm)("SINF_GRUPOS", Messages, Sub(Window)
-                                                                               ' Its first activation, as the user's click on the loaded window gives it (under Xvfb one came while it loaded, and was let pass).
-                                                                               Window.bStart = True
-                                                                               GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {EventArgs.Empty})
-                                                                               GetType(Forms.GuardataImportForm).GetMethod("SearchSimpleButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
-                                                                               Listed = CType(Window.Controls.Find("ImportGrid2Control1", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
-                                                                           End Sub, Config.SystemConnectionString)
-        Assert.Empty(Messages)
+        Try
+            Dim Windows As List(Of String) = RunSearching(Of Forms.GuardataImportForm)("SINF_GRUPOS", Messages, Sub(Window)
+                                                                                                                 ' Its first activation, as the user's click on the loaded window gives it (under Xvfb one came while it loaded, and was let pass).
+                                                                                                                 Window.bStart = True
+                                                                                                                 GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {EventArgs.Empty})
+                                                                                                                 GetType(Forms.GuardataImportForm).GetMethod("SearchSimpleButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                                                                                 Listed = CType(Window.Controls.Find("ImportGrid2Control1", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
+                                                                                                             End Sub, Config.SystemConnectionString)
+            Assert.Equal({"GuardataImportForm"}, Windows)
+            Assert.Empty(Messages)
+            Assert.All(Layouts, Sub(Layout) Assert.True(File.Exists(Layout), Layout))
+        Finally
+            RemoveLayouts()
+        End Try
         Assert.Equal({"1", "2"}, Listed.Select(Function(Document) Document.Folio).OrderBy(Function(Folio) Folio))
     End Sub
 

@@ -7,7 +7,8 @@ Namespace Common.Classes
 
     ''' <summary>
     ''' Keeps the layout a user gave a grid (which columns show, in what order and how wide)
-    ''' between sessions: one file per form and grid, in the user's application data.
+    ''' between sessions: one file per form and grid, v and the layout's name (.xml) in the Temp folder beside the
+    ''' program (StartupPath\Temp), where the windows look for it.
     ''' </summary>
     Public Class CLS_xtraGridControl
 
@@ -61,7 +62,7 @@ Namespace Common.Classes
             For Each invalid As Char In Path.GetInvalidFileNameChars()
                 name = name.Replace(invalid, "_"c)
             Next
-            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Layouts", name & ".xml")
+            Return Path.Combine(Application.StartupPath, "Temp", "v" & name & ".xml")
         End Function
 
     End Class
