@@ -121,4 +121,26 @@ Public Class ProgramTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub The_import_window_shows_its_buttons_and_Importar_asks_for_the_files_first()
+        Using Window As New MainRibbonForm(), Closer As New DialogCloser()
+            ' OPC041's routine, with the main window as the parent it opens the import window in.
+            Dim Launcher As Type = GetType(MainRibbonForm).Assembly.GetType("LORVAVEX.MINETRA.Satelites.Facturak.FormLauncher")
+            Launcher.GetMethod("ShowImportDirection").Invoke(Nothing, {Window, CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, False})
+            Dim Import As eFacturasWinForms.xFEC610014 = Window.MdiChildren.OfType(Of eFacturasWinForms.xFEC610014)().Single()
+            Application.DoEvents()
+            ' The button lies inside the ribbon, where the user can press it.
+            Dim Button As ToolStripItem = Import.RibbonControl.Controls.OfType(Of TabControl)().Single().SelectedTab.Controls.OfType(Of ToolStrip)().Single().Items.Cast(Of ToolStripItem)().Single(Function(Item) Item.Text = "Importar")
+            Dim Bounds As Drawing.Rectangle = Button.Bounds
+            Dim Parent As Control = Button.Owner
+            Do Until Parent Is Import.RibbonControl
+                Bounds.Offset(Parent.Location) : Parent = Parent.Parent
+            Loop
+            Assert.True(Import.RibbonControl.ClientRectangle.Contains(Bounds), String.Format("Importar at {0} outside the ribbon {1}", Bounds, Import.RibbonControl.ClientRectangle))
+            Button.PerformClick()
+            Application.DoEvents()
+            Assert.Contains("Cargue primero los archivos a importar.", Closer.Texts)
+        End Using
+    End Sub
+
 End Class

@@ -135,6 +135,8 @@ namespace DevExpress.XtraBars.Ribbon
                     tabs.TabPages.Add(tab);
                 }
                 if (selected != null) SelectedPage = selected;
+                // As the real ribbon, a page shows whole whatever smaller height the designer wrote.
+                if (tabs.TabPages.Count > 0 && Height < 120) Height = 120;
                 ResumeLayout();
             }
             finally { building = false; }
