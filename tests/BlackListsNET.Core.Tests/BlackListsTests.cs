@@ -169,6 +169,18 @@ namespace BlackListsNET.Core.Tests
     /// </summary>
     public class InstallerTests
     {
+        /// <summary>What a run without a form reports to its caller's context (what a form's callback would be handed).</summary>
+        private sealed class Steps : System.Threading.SynchronizationContext
+        {
+            public readonly List<LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo> Reported = new List<LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo>();
+
+            public override void Post(System.Threading.SendOrPostCallback d, object state)
+            {
+                var fields = d.Target.GetType().GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic);
+                Reported.AddRange(fields.Select(f => f.GetValue(d.Target)).OfType<LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo>());
+            }
+        }
+
         [Fact]
         public void Install_AfterTheProjectCheck_LeavesTheVerificationAndVoucherButtons()
         {
@@ -194,9 +206,20 @@ namespace BlackListsNET.Core.Tests
                     var vouchers = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { ProgramName = "RelacionB" }).OrderBy(b => b.Order).ToList();
                     Assert.Equal(new[] { "VERXML", "DESCXML", "VERPDF", "DESCPDF" }, vouchers.Select(b => b.Prompt));
                     Assert.All(vouchers, b => Assert.True(System.IO.File.Exists(b.IconPath)));
+
+                    // The local verification of the suppliers against article 69 through the library's entry (no process id,
+                    // so no ServerZero), with the list settings emptied: it records itself in the history book, then stops at the settings.
+                    SqlHelper.ExecuteNonQuery("DELETE FROM [ConfiguracionLN]", LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
+                    var steps = new Steps();
+                    System.Threading.SynchronizationContext.SetSynchronizationContext(steps);
+                    new BlackListsNETCore.CLS_Execute().ExecuteOption(string.Empty, "admin admin 2 0 1 0 1 0 1 1", AppDomain.CurrentDomain.BaseDirectory);
+                    var history = new CLS_HistorialVerificacionArticulo69BAL().GetLasHistorial("69");
+                    Assert.Equal(new[] { "69", "", "769" }, new[] { history.Articulo, history.Message, history.Accion });
+                    Assert.Equal("No se pudo generar archivo xml con el nuevo layout!. No es posible obtener los ajustes generales..", steps.Reported.Single(r => r.StepCustom == "ErrorByCall").MssgGral);
                 }
                 finally
                 {
+                    System.Threading.SynchronizationContext.SetSynchronizationContext(null);
                     LORVAVEX.EVRERA.GLOBAL.CONFIG = null;
                     LORVAVEX.EVRERA.GLOBAL.gUsuario = null;
                 }

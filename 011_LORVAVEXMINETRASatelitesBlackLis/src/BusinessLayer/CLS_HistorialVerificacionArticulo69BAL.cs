@@ -127,7 +127,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
         public CLS_BookStructure GetBookStructure(string AssemblyName)
         {
             List<string[]> fields = new List<string[]> { new[] { F.FechaVerificacion, "FECHA" }, new[] { F.Articulo }, new[] { F.Message }, new[] { F.Accion } };
-            foreach (string name in Numbers) fields.Add(new[] { name, "NUMERICO" });
+            foreach (string name in Numbers) fields.Add(new[] { name, "NUMERO" });
             return CLS_BookStructureBuilder.Build(AssemblyName, BookName, "Historial de verificaciones de las listas negras", "1.0.0.0", fields);
         }
     }
