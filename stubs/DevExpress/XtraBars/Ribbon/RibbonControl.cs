@@ -22,6 +22,9 @@ namespace DevExpress.XtraBars.Ribbon
         int initializing;
         bool building;
 
+        /// <summary>The height that shows the quick-access strip, the page tabs and a page's buttons whole.</summary>
+        const int PageHeight = 120;
+
         public RibbonControl()
         {
             items = new BarItems(this);
@@ -34,7 +37,7 @@ namespace DevExpress.XtraBars.Ribbon
             Controls.Add(tabs);
             Controls.Add(top);
             Dock = DockStyle.Top;
-            Height = 120;
+            Height = PageHeight;
             tabs.SelectedIndexChanged += (s, e) => { if (!building) SelectedPageChanged?.Invoke(this, EventArgs.Empty); };
             tabs.Selecting += (s, e) =>
             {
@@ -136,7 +139,7 @@ namespace DevExpress.XtraBars.Ribbon
                 }
                 if (selected != null) SelectedPage = selected;
                 // As the real ribbon, a page shows whole whatever smaller height the designer wrote.
-                if (tabs.TabPages.Count > 0 && Height < 120) Height = 120;
+                if (tabs.TabPages.Count > 0 && Height < PageHeight) Height = PageHeight;
                 ResumeLayout();
             }
             finally { building = false; }
