@@ -88,8 +88,8 @@ Partial Public NotInheritable Class AutoImportForm
             inProcesedImportPath = IIf(inChildDirectory, ProcessedPathEdit.Text, String.Empty)
 
             Dim configBal As New BusinessLayer.CLS_GeneralConfigBAL
-            ' This reads the global connection string, which ProcessRecord may have switched to a
-            ' company database on an earlier file.
+            ' This reads the global connection string, which ProcessRecord restores after each
+            ' file.
             configBal.ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
             SetProgramMessage("Obteniendo configuración general")
             generalConfig = configBal.GetGeneralConfig()
@@ -145,6 +145,7 @@ Partial Public NotInheritable Class AutoImportForm
     Private Sub ProcessRecord(ByVal inDataRow As DataRow, ByVal inRow As Integer, ByVal inConfiguracion As EntityObjects.CLS_BitacoraInfo, ByVal inProcesedPath As String, ByVal inErrorPath As String)
         Dim firstConnection As String
         Dim secondConnection As String
+        Dim originalConnection As String = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
         Try
             Dim ls_ComConBAL As New BusinessLayer.CLS_ComConBAL
             Dim companies As New List(Of EntityObjects.CLS_CompConInfo)
@@ -174,9 +175,8 @@ Partial Public NotInheritable Class AutoImportForm
                 ImportRow(inDataRow, inRow, inConfiguracion, inProcesedPath, inErrorPath)
             End If
             If firstConnection <> String.Empty Then
-                ' This changes the process-wide connection string and leaves it set after
-                ' returning, so later imports and config reads use the last matched company
-                ' database.
+                ' This changes the process-wide connection string for this row; the original
+                ' value is restored before returning.
                 LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = firstConnection
                 ImportRow(inDataRow, inRow, inConfiguracion, inProcesedPath, inErrorPath)
             End If
@@ -185,6 +185,8 @@ Partial Public NotInheritable Class AutoImportForm
                 ImportRow(inDataRow, inRow, inConfiguracion, inProcesedPath, inErrorPath)
             End If
         Catch
+        Finally
+            LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = originalConnection
         End Try
     End Sub
 #End Region
