@@ -66,7 +66,7 @@ Partial Public NotInheritable Class AutoImportForm
                         oMaestra = CLS_IoXMLBAL.CreategMaestraObject(row, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
                         oFactura = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv2_2.Comprobante.LoadFromFile(row("full_path"))
                         If oMaestra Is Nothing Then
-                            Throw New Exception("No se pudo generar el objeto CLS_gMaestra con el archivo: {0}")
+                            Throw New Exception(String.Format("No se pudo generar el objeto CLS_gMaestra con el archivo: {0}", row("nombre_archivo")))
                         End If
 
                         'ACTUALIZAR CLAVE DE NOMINA
@@ -125,7 +125,7 @@ Partial Public NotInheritable Class AutoImportForm
                         oMaestra = CLS_IoXMLBAL.CreategMaestraObject(row, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
                         Dim OFactura32 As LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante = LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(row("full_path"))
                         If oMaestra Is Nothing Then
-                            Throw New Exception("No se pudo generar el objeto CLS_gMaestra con el archivo: {0}")
+                            Throw New Exception(String.Format("No se pudo generar el objeto CLS_gMaestra con el archivo: {0}", row("nombre_archivo")))
                         End If
                         ' The discount and the ISH tax are set only for version 3.2, before the
                         ' header is saved.
