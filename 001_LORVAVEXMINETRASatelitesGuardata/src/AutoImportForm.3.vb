@@ -20,8 +20,8 @@ Partial Public NotInheritable Class AutoImportForm
         Dim maestraBal As New CLS_gMaestraBAL
         maestraBal.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
         maestraInfo = CLS_IoXMLBAL.CreategMaestraObject(row)
-        maestraInfo.ID = CInt(row(""))
         If maestraInfo IsNot Nothing Then
+            maestraInfo.ID = CInt(row(""))
             vigente = True
             Dim estatusEncontrado As Boolean = False
             Dim canceladosCount As Integer = 0
@@ -217,7 +217,7 @@ Partial Public NotInheritable Class AutoImportForm
 
     Public Sub AppendLogEntry(idUsuario As String, sUser As String)
         Dim _fileName As String
-        Dim fileName As String = "LOG_GUARDATA_{0}_U{1}_{2}.txt"
+        Dim fileName As String = "C:\BitacorasLORVAVEX\LOG_GUARDATA_{0}_U{1}_{2}.txt"
         Dim dateNow As Date = DateTime.Now
 
         Try
