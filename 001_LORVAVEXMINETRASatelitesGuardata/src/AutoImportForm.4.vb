@@ -46,7 +46,6 @@ Partial Public Class AutoImportForm
                     ' skip them.
                     Dim rfcList() As String = (From ip In Me._companyConfigs Select rfcValue = ip.RFC).ToArray
                     If Not String.IsNullOrEmpty(primaryPath) Then
-                        If secondaryPath <> primaryPath Then
                             If IO.Directory.Exists(primaryPath) Then
                                 _backgroundCallback.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "INIT_ITEM"})
                                 _fileMover.ProcessDateRangeFolders(_backgroundCallback, primaryPath, fromDate, toDate)
@@ -76,7 +75,6 @@ Partial Public Class AutoImportForm
                                 AppendLogEntry(String.Format("La ruta '{0}' no existe", primaryPath), "ADVERTENCIA")
                                 _backgroundCallback.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "END_ITEM", .MssgGral = "Proceso Finalizado", .MssgDet = "Verifica la ruta primaria y vuelve a intentarlo"})
                             End If
-                        End If
                     End If
                     If Not String.IsNullOrEmpty(secondaryPath) Then
                         If secondaryPath <> primaryPath Then
@@ -176,13 +174,12 @@ Partial Public Class AutoImportForm
             Dim k As Integer = 0, i As Integer = Me._resultTable.Rows.Count, CurrentRow As Integer = 0, j As Integer = 0
             SetProgramMessage("Inicio la actualización del estatus")
             logInfo.NumBuscados = files.Count
-            ' This is set once, before the loop, so it records when the batch started importing.
-            logInfo.FechaTerminacion = DateTime.Now
             Dim strUuid As String = String.Empty
             Dim rowFile As DataRow
             Dim lstDetails As New List(Of CLS_BitacoraMultiempresa_Info.detailsInfo)
             For Each itm In files
                 Dim oDetailInfo = New CLS_BitacoraMultiempresa_Info.detailsInfo
+                strUuid = String.Empty
                 Try
                     ' j grows by one per file, including failed ones. It first exceeds 10000
                     ' before the 10002nd file, which triggers a five-second pause and a reset to
@@ -203,6 +200,7 @@ Partial Public Class AutoImportForm
                     ' lstBitacora is passed ByRef, so ImportXmlFile can return the log entry that
                     ' ProcessRecord uses next.
                     rowFile = ImportXmlFile(oGeneralConfigInfo, itm.FullName, targetFolder, lstBitacora)
+                    strUuid = rowFile.Item("UUID").ToString
                     _backgroundCallback.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "UPDATE_CONTROLS_ROW_UPDATED", .Obj = rowFile})
                     ProcessRecord(rowFile, k, lstBitacora, processedFolder, targetFolder)
                     ' A null MENSAJE becomes an empty string, so the file is counted as an error
@@ -219,7 +217,6 @@ Partial Public Class AutoImportForm
                         ' error counts below depend on MENSAJE instead.
                         oDetailInfo.Status = IIf(rowFile.Item("COD_STATUS") IsNot DBNull.Value AndAlso rowFile.Item("COD_STATUS").ToString = 1, "EXITO", "ERROR")
                     End If
-                    strUuid = rowFile.Item("UUID")
                     lstDetails.Add(oDetailInfo)
                     ' Any message that contains "VÁLIDO" after upper-casing counts as imported.
                     If msg.ToUpper.Contains("VÁLIDO") Then
@@ -245,6 +242,10 @@ Partial Public Class AutoImportForm
                         oDetailInfo.Status = "ERROR"
                         oDetailInfo.FechaCreacion = DateTime.Parse(itm.CreationTime)
                     End If
+                    If Not lstDetails.Contains(oDetailInfo) Then
+                        lstDetails.Add(oDetailInfo)
+                        errorCount += 1
+                    End If
                 Finally
                     ' Runs for failed files too, so the progress and pause counters advance once
                     ' per file whatever the outcome.
@@ -260,6 +261,7 @@ Partial Public Class AutoImportForm
                 CurrentRow += 1
             Next
             If logInfo IsNot Nothing Then
+                logInfo.FechaTerminacion = DateTime.Now
                 Me._companyLogBal.Save(logInfo)
             Else
                 AppendLogEntry("El parámetro de la bitácora llego en nulo, el registro no será almacenado", "WARNING")
