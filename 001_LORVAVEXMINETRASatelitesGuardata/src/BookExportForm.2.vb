@@ -180,12 +180,11 @@ Partial Public NotInheritable Class BookExportForm
                 ' loads that book.
                 Me.bEnableEvents = True
                 Me.DefaultBookCBK.EditValue = CType(Me.ObtenerUltimoLibro(), System.Decimal)
-                End
             End If
 
         Else
             Me.TarBookLayoutItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Never
-            Me.IdBookCBK.Visible = True
+            Me.IdBookCBK.Visible = False
 
 
             If Not Me._generalConfig Is Nothing Then
