@@ -27,7 +27,7 @@ Partial Public NotInheritable Class BookExportForm
         ' one.
         Dim scope As BookFilterScopeA = Nothing
 
-        ' Any exception that reaches the outer Catch ends the import and shows no message.
+        ' Any exception that reaches the outer Catch ends the import and shows its message.
         ' Per-file errors are recorded inside the batch loop instead.
         Try
             Dim xmlPath As String = String.Empty
@@ -213,19 +213,18 @@ Partial Public NotInheritable Class BookExportForm
                                 Dim ioXml As New CLS_IoXMLBAL() With {.FacturakInfo = companiaInfo}
                                 Dim fileRow As DataRow = AddXmlFileRow(generalConfig, CStr(uuidRow(StringLookup.a(1663674916))), concepto, bitacoraInfo)
 
-                                ' A message from AddXmlFileRow is thrown outside the per-file Try.
-                                ' It ends the whole import through the outer Catch, this file gets
-                                ' no log entry, and the current batch is never inserted.
-                                If Not String.IsNullOrEmpty(fileRow(StringLookup.a(1663666228)).ToString()) Then
-                                    Throw New Exception(fileRow(StringLookup.a(1663666228)).ToString())
-                                End If
-
                                 Dim additionalBAL As CLS_AdditionalComponentsBAL
 
                                 Try
                                     ' The total shown includes files skipped for having no UUID.
                                     SplashScreenManager1.SetWaitFormDescription(String.Format(StringLookup.a(1663645325), fileCounter, files.Count()))
                                     xmlPath = CStr(uuidRow(StringLookup.a(1663674916)))
+
+                                    ' A message from AddXmlFileRow fails this file only: it is
+                                    ' logged and the import goes on with the next one.
+                                    If Not String.IsNullOrEmpty(fileRow(StringLookup.a(1663666228)).ToString()) Then
+                                        Throw New Exception(fileRow(StringLookup.a(1663666228)).ToString())
+                                    End If
 
                                     ' The Catch below overwrites the message column with the
                                     ' thrown text, so that text is what gets logged. Only the
@@ -417,7 +416,7 @@ Partial Public NotInheritable Class BookExportForm
                                             ' The value in the first row of this table picks the
                                             ' builder. The list builder can return several
                                             ' datasets, while the other adds exactly one.
-                                            If nominaDataSet IsNot Nothing And nominaDataSet.Tables.Contains(StringLookup.a(1663638948)) And nominaDataSet.Tables(StringLookup.a(1663638948)).Rows.Count > 0 AndAlso nominaDataSet.Tables(StringLookup.a(1663638948)).Columns.Contains(StringLookup.a(1663638995)) Then
+                                            If nominaDataSet IsNot Nothing AndAlso nominaDataSet.Tables.Contains(StringLookup.a(1663638948)) AndAlso nominaDataSet.Tables(StringLookup.a(1663638948)).Rows.Count > 0 AndAlso nominaDataSet.Tables(StringLookup.a(1663638948)).Columns.Contains(StringLookup.a(1663638995)) Then
                                                 If nominaDataSet.Tables(StringLookup.a(1663638948)).Rows(0)(StringLookup.a(1663638995)).ToString() = StringLookup.a(1663638977) Then
                                                     bookDatasets = reciboBAL.GetNomina12BookDataSet_List(xmlPath, nominaComprobante, maestraInfo.uuid)
                                                 Else
@@ -660,6 +659,8 @@ Partial Public NotInheritable Class BookExportForm
                                             additionalBAL.FillAdditionalBooks(maestraInfo.Origen, xmlPath, _bookDatasetBooks, _bookDatasetAuthors, _bookDatasetPublishers, _bookDatasetCategories, _bookDatasetLanguages, _bookDatasetLinks)
                                         Catch fillEx As Exception
                                         End Try
+                                    Else
+                                        Throw New Exception("El archivo XML no es válido.")
                                     End If
 
                                 Catch fileEx As Exception
@@ -739,7 +740,11 @@ Partial Public NotInheritable Class BookExportForm
                             ' every later batch calls InsertBooksG. With nothing imported the If
                             ' yields String.Empty, and ProcessRows can still run when chk_procesar
                             ' is checked.
-                            If String.IsNullOrEmpty(If(importedUuids.Count > 0, scope.DataAccess.InsertBooksG(), String.Empty)) AndAlso chk_procesar.Checked Then
+                            Dim insertResult As String = If(importedUuids.Count > 0, scope.DataAccess.InsertBooksG(), String.Empty)
+                            If Not String.IsNullOrEmpty(insertResult) Then
+                                Throw New Exception(insertResult)
+                            End If
+                            If String.IsNullOrEmpty(insertResult) AndAlso chk_procesar.Checked Then
                                 ProcessRows(maestraSchema)
                             End If
 
@@ -758,6 +763,7 @@ Partial Public NotInheritable Class BookExportForm
             End If
 
         Catch ex As Exception
+            XtraMessageBox.Show(ex.Message)
         End Try
 
     End Sub
