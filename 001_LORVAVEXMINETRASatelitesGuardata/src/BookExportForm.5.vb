@@ -525,9 +525,9 @@ Partial Public NotInheritable Class BookExportForm
                                             Dim rowsDets() As DataRow
                                             ' Select returns an array, so the detail copies added
                                             ' in the loop below are not picked up by it. Each copy
-                                            ' keeps the other values and gets ioXMLPK set to
-                                            ' IdComprobante before the increment, which is the
-                                            ' position of the comprobante row added just above.
+                                            ' keeps the other values and gets FKrecibo and ioXMLPK
+                                            ' set to IdComprobante before the increment, which is
+                                            ' the position of the comprobante row added just above.
                                             rowsDets = bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Select(String.Format("FKrecibo={0}", bll.IdComprobante - 1))
 
                                             For Each rowdetail As DataRow In rowsDets
@@ -537,6 +537,7 @@ Partial Public NotInheritable Class BookExportForm
                                                 Next
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Add(newRowDetail)
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).BeginEdit()
+                                                bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).Item("FKrecibo") = bll.IdComprobante
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).Item(Column.ioXMLPK) = bll.IdComprobante
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).EndEdit()
                                             Next
@@ -580,6 +581,8 @@ Partial Public NotInheritable Class BookExportForm
                                 additionalBAL.FillAdditionalBooks(eFacturakInfoLocal.Origen, xmlPath, _bookDatasetBooks, _bookDatasetAuthors, _bookDatasetPublishers, _bookDatasetCategories, _bookDatasetLanguages, _bookDatasetLinks)
                             Catch ex As Exception
                             End Try
+                        Else
+                            Throw New Exception("XML no válido")
                         End If
                     End If
                 Catch ex As Exception
