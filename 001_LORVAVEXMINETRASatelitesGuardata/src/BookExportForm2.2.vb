@@ -19,8 +19,8 @@ Partial Public NotInheritable Class BookExportForm2
     ''' <summary>
     ''' Despite its name, this routes one row to the company databases whose RFC matches the sender
     ''' or the receiver. It temporarily swaps the global CONFIG.SystemConnectionString and imports
-    ''' the row once per match. If both RFCs match, the row is imported twice, once into each
-    ''' database, and bitacora is saved once per import.
+    ''' the row once per match. If both RFCs match different databases, the row is imported twice,
+    ''' once into each database, and bitacora is saved once per import.
     ''' </summary>
     Private Sub ComputeDiscount(ByVal dataRow As DataRow, bitacora As CLS_BitacoraInfo)
 
@@ -33,8 +33,8 @@ Partial Public NotInheritable Class BookExportForm2
         Dim CompConOrigen As String = String.Empty
         Dim CompConDestino As String = String.Empty
 
-        ' Any failure while reading the company list is swallowed, which leaves both strings
-        ' empty, so the row is imported into the current database.
+        ' Any failure while reading the company list marks the row as failed, and the row is not
+        ' imported.
         Try
             ListComCon = comConBal.GetEntityObjects
 
@@ -49,7 +49,13 @@ Partial Public NotInheritable Class BookExportForm2
             Next
 
         Catch ex As Exception
-
+            dataRow(NAME_COLUMN_MENSAJE_EXPORTACION) = ex.Message
+            dataRow(NAME_COLUMN_HABILITADO) = 2
+            bitacora.Message = dataRow(NAME_COLUMN_MENSAJE_EXPORTACION)
+            WriteLog(String.Format(EXCEPCION_FEExportComprobante, ex.Message), TITULO_ADVERTENCIA_EXPORTACION)
+            Dim bitacoraBAL As New CLS_BitacoraBAL
+            bitacoraBAL.Save(bitacora)
+            Return
         End Try
 
         ' No matching company means the row goes to the database already configured.
@@ -62,7 +68,7 @@ Partial Public NotInheritable Class BookExportForm2
             ImportInvoiceRow(dataRow, bitacora)
         End If
 
-        If CompConDestino <> String.Empty Then
+        If CompConDestino <> String.Empty AndAlso CompConDestino <> CompConOrigen Then
             CONFIG.SystemConnectionString = CompConDestino
             ImportInvoiceRow(dataRow, bitacora)
         End If
@@ -172,6 +178,8 @@ Partial Public NotInheritable Class BookExportForm2
                                 dataRow(NAME_COLUMN_ID_GMAESTRA) = idGMaestra
                                 bitacora.Message = dataRow(NAME_COLUMN_MENSAJE_EXPORTACION)
 
+                            Else
+                                Throw New Exception("No he podido guardar la informacion de gMaestraInfo")
                             End If
 
                         Case 3.2
@@ -291,6 +299,8 @@ Partial Public NotInheritable Class BookExportForm2
                                 dataRow(NAME_COLUMN_ID_GMAESTRA) = idGMaestra
                                 bitacora.Message = dataRow(NAME_COLUMN_MENSAJE_EXPORTACION)
 
+                            Else
+                                Throw New Exception("No he podido guardar la informacion de gMaestraInfo")
                             End If
 
                         Case 3.3
