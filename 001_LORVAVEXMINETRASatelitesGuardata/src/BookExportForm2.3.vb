@@ -72,7 +72,6 @@ Partial Public NotInheritable Class BookExportForm2
 		af = New DataSet()
 		af.ReadXml(i1)
 		c = CLS_IoXMLBAL.CreategMaestraObject(a)
-		o = c.uuid
 		aa = cfdv3_3.Comprobante.LoadFromFile(a.Item("FileName"))
 
 		If c Is Nothing Then
@@ -81,6 +80,7 @@ Partial Public NotInheritable Class BookExportForm2
 			' For payroll receipts this header-level discount is replaced per receipt by the
 			' receipt's deductions.
 			c.Descuento = Convert.ToDouble(GetDiscount(aa))
+			o = c.uuid
 		End If
 
 		If af IsNot Nothing Then
@@ -256,6 +256,7 @@ Partial Public NotInheritable Class BookExportForm2
 					End If
 
                     ap = ad.Save(c, a.Item("FileName"), Nothing)
+                    If ap > 0 Then
 
 					x3 = CLS_IoXMLBAL.CreategComprobanteObject(a, ap, CommonsResGuardata.GetStringResource("a333649504"), String.Empty)
 					If aq > 0 Then
@@ -286,6 +287,8 @@ Partial Public NotInheritable Class BookExportForm2
                             Comprobante_3_3_Pagos.Insert6(q, ad.ConnectionString)
                         Next
                     Next
+
+                    End If
 
 					aq += 1
 
@@ -384,6 +387,8 @@ Partial Public NotInheritable Class BookExportForm2
 					b.Message = a.Item("ModuleID")
 
 				End If
+			Else
+				Throw New Exception("No he podido guardar la informacion de gMaestraInfo")
 			End If
 		End If
 
@@ -409,9 +414,10 @@ Partial Public NotInheritable Class BookExportForm2
 
 		aa = CLS_IoXMLBAL.CreategMaestraObject(a)
 
-		aa.ID = a.Item("Comp_IdgMaestra")
 
 		If aa IsNot Nothing Then
+
+			aa.ID = a.Item("Comp_IdgMaestra")
 
 			ac = True
 			Dim ak As Boolean = False
