@@ -22,7 +22,7 @@ Partial Public NotInheritable Class BookExportForm2
                 Dim contador As Integer = 0
                 ' Holds "done\total" for the splash text. For example, "3\10" after three of ten
                 ' entries.
-                _exportFileName = String.Format("{0}\{1}", contador, Resultado.Entries.Count())
+                _exportFileName = String.Format("{0}\{1}", contador, If(Resultado.Entries Is Nothing, 0, Resultado.Entries.Count()))
 
 
                 WriteLog(String.Format("Guardatas Obtenidas: {0}", String.Format("{0}, Fecha: {1}", Resultado.Label, Resultado.Timestamp.ToShortDateString())), "Info")
@@ -53,6 +53,7 @@ Partial Public NotInheritable Class BookExportForm2
                                 Dim path As String = String.Format("{0}\{1}.xml", Date.Parse(CStr(Resultado.Timestamp)).ToString("yyyyMMdd"), DateTime.Now.ToString("yyyyMMddHHmmssfff"))
 
                                 If Not File.Exists(path) Then
+                                    Directory.CreateDirectory(IO.Path.GetDirectoryName(path))
                                     File.WriteAllText(path, strXMLS)
                                 End If
 
@@ -177,8 +178,10 @@ Partial Public NotInheritable Class BookExportForm2
             _dateList = New List(Of Date)
 
 
-            BbiCargaArchivosDeRuta.Enabled = True
-            BbiCancelConnectXMLs.Enabled = False
+            Me.Invoke(New MethodInvoker(Sub()
+                                            BbiCargaArchivosDeRuta.Enabled = True
+                                            BbiCancelConnectXMLs.Enabled = False
+                                        End Sub))
             WaitSplashScreen.ShowWaitForm()
             WaitSplashScreen.SetWaitFormCaption("Cargando el archivo")
 
@@ -197,6 +200,9 @@ Partial Public NotInheritable Class BookExportForm2
             ' Both ends of the range are inclusive.
             While DateStart <= dateEndMax
                 Dim WS_GUARDATA As SI_ListaXML_OBClient = CreateServiceClient()
+                If WS_GUARDATA Is Nothing Then
+                    Exit While
+                End If
                 ' In "Sat WS" mode there is one call per header row per day, and rows whose
                 ' ZCTIPONOM is "Sat WS" are skipped. Otherwise there is one call per day using the
                 ' combo's value.
@@ -262,12 +268,17 @@ Partial Public NotInheritable Class BookExportForm2
                         ' The day advances in Finally, so a failing day is skipped and the loop
                         ' still ends.
                         DateStart = DateStart.AddDays(1)
+                        CloseServiceClient(WS_GUARDATA)
                     End Try
                 Else
                     Try
                         Try
                             If _cancelRequested Then
                                 bkwProcessConnectXMLs.CancelAsync()
+                            End If
+                            If bkwProcessConnectXMLs.CancellationPending Then
+                                e.Cancel = True
+                                Exit While
                             End If
 
                             'este select options quiere decir que solo traeras informacion por dia.
@@ -301,6 +312,7 @@ Partial Public NotInheritable Class BookExportForm2
                         End Try
                     Finally
                         DateStart = DateStart.AddDays(1)
+                        CloseServiceClient(WS_GUARDATA)
                         contador += 1
                         Dim TotalDate As Integer = CInt(DateDiff(DateInterval.Day, dteFechaInicio.DateTime, bWaitPeriod.DateTime) + 1)
                         ' One step per day. For example, 5 days give 20% each.
@@ -326,6 +338,14 @@ Partial Public NotInheritable Class BookExportForm2
 
             ' The cancel flag is cleared so the next run starts uncancelled.
             _cancelRequested = False
+        End Try
+    End Sub
+
+    Private Shared Sub CloseServiceClient(client As SI_ListaXML_OBClient)
+        Try
+            client.Close()
+        Catch
+            client.Abort()
         End Try
     End Sub
 
@@ -402,8 +422,8 @@ Partial Public NotInheritable Class BookExportForm2
                             dteFechaInicio.EditValue = Date.Today.AddDays(Integer.Parse(CStr(datosFile.Tables(0).Rows(0)("RESTAR_DIAS") * -1)))
                             bWaitPeriod.EditValue = DateTime.Now
                         Else
-                            dteFechaInicio.EditValue = IIf(datosFile.Tables(0).Rows(0).IsNull("BEGDA") = False, Date.Parse(CStr(datosFile.Tables(0).Rows(0)("BEGDA"))), Nothing)
-                            bWaitPeriod.EditValue = IIf(datosFile.Tables(0).Rows(0).IsNull("ENDDA") = False, Date.Parse(CStr(datosFile.Tables(0).Rows(0)("ENDDA"))), DateTime.Now)
+                            dteFechaInicio.EditValue = If(datosFile.Tables(0).Rows(0).IsNull("BEGDA") = False, CObj(Date.Parse(CStr(datosFile.Tables(0).Rows(0)("BEGDA")))), Nothing)
+                            bWaitPeriod.EditValue = If(datosFile.Tables(0).Rows(0).IsNull("ENDDA") = False, Date.Parse(CStr(datosFile.Tables(0).Rows(0)("ENDDA"))), DateTime.Now)
                         End If
 
                         ' An unattended run always uses "Sat WS" mode, so it makes one call per
