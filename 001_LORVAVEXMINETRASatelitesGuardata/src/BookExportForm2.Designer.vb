@@ -557,7 +557,7 @@ Partial Public NotInheritable Class BookExportForm2
         'gcEstadosDeErroresEnRevision
         '
         Me.gcEstadosDeErroresEnRevision.Caption = "Diagnóstico"
-        Me.gcEstadosDeErroresEnRevision.ColumnEdit = Me.RepositoryItemCheckEdit1
+        Me.gcEstadosDeErroresEnRevision.ColumnEdit = Me.RepositoryItemMemoEdit1
         Me.gcEstadosDeErroresEnRevision.FieldName = "Gd_Pisam_Reporte_Errores_Editable"
         Me.gcEstadosDeErroresEnRevision.Name = "gcEstadosDeErroresEnRevision"
         Me.gcEstadosDeErroresEnRevision.OptionsColumn.ReadOnly = True
