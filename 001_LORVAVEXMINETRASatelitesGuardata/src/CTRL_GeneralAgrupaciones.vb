@@ -82,10 +82,9 @@ Public Class CTRL_GeneralAgrupaciones
                 ' sign, not parentheses.
                 e.DisplayText = FormatCurrency(e.Value, 2, TriState.False, TriState.False, TriState.UseDefault)
 
-                If e.DataField.Caption = "Registros" Then
-                    e.DisplayText = String.Format("{0:D}", e.Value)
-                End If
-
+            End If
+            If e.DataField.Caption = "Registros" Then
+                e.DisplayText = String.Format("{0:0}", e.Value)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
