@@ -6,6 +6,7 @@ Public Class CancelReceiptForm
 
 #Region "Properties"
     Private mgMaestraInfo As CLS_gMaestraInfo
+    Private mAcuseFilePath As String = String.Empty
 #End Region
 
 #Region "Metodos Publicos"
@@ -27,6 +28,17 @@ Public Class CancelReceiptForm
             Me.MostrarAcuseCancelado()
         Catch ex As Exception
             MessageBox.Show(ex.Message, Me.Name, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
+    End Sub
+
+    Private Sub Form_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        If String.IsNullOrEmpty(Me.mAcuseFilePath) Then
+            Return
+        End If
+        Try
+            ' Delete errors are ignored so cleanup never interrupts closing the form.
+            File.Delete(Me.mAcuseFilePath)
+        Catch
         End Try
     End Sub
 
@@ -56,12 +68,8 @@ Public Class CancelReceiptForm
             stylesheet.Save(filePath)
             Me.ReceiptBrowser.Navigate(filePath)
 
-            Try
-                ' Delete errors are ignored so cleanup never stops the acknowledgment from
-                ' showing.
-                File.Delete(filePath)
-            Catch
-            End Try
+            ' The file is deleted when the form closes, after the browser has loaded it.
+            Me.mAcuseFilePath = filePath
         Catch ex As Exception
             ' Only the message survives, and Form_Load shows it.
             Throw New Exception(ex.Message)
