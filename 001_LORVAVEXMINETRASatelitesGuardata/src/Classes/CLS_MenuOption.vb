@@ -247,7 +247,7 @@ Public Class CLS_MenuOption
                         PeformDescargarPDF(ParameterList(0))
                     End If
                 Case "VERFACTURA"
-                    If ParameterList.Count > 0 Then
+                    If ParameterList.Count > 1 Then
                         PerformVerPDFfactura(ParameterList(0), CInt(ParameterList(1)))
                     End If
                 Case "EXPORTARXML"
@@ -267,7 +267,7 @@ Public Class CLS_MenuOption
                         GeneralImportBULK(ParameterList(0))
                     End If
                 Case "GBE"
-                    PerformReporteComprobantes(ParameterList(0))
+                    PerformReporteComprobantes(If(ParameterList.Count > 0, ParameterList(0), String.Empty))
                 Case "GBG"
                     PerformReport("GetVentasAnual_Guardata")
                 Case "GBH"
@@ -1249,6 +1249,7 @@ Public Class CLS_MenuOption
 
                         Dim objBitacoraBAL As New CLS_gMaestraBAL
                         Dim objgMaestraInfo As CLS_gMaestraInfo = objBitacoraBAL.GetEntityObjectsByUUID(pdfFiles(index))
+                        If objgMaestraInfo Is Nothing Then Continue For
                         Dim objFatturaReportBAL As New CLS_ReportBAL
                         Dim ReportInfo As CLS_ReportInfo
                         If String.Compare(objgMaestraInfo.Origen, "Recibos de Nómina") = 0 Then
@@ -1257,7 +1258,7 @@ Public Class CLS_MenuOption
                             ReportInfo = objFatturaReportBAL.GetReport("GetComprobantes")
                         End If
 
-                        Dim objGuardataMaestra As CLS_gMaestraInfo = objBitacoraBAL.GetEntityObjectsByUUID(pdfFiles(index))
+                        Dim objGuardataMaestra As CLS_gMaestraInfo = objgMaestraInfo
                         Dim FilePDF As String = $"{objBitacoraBAL.GetMaestraOutputFileName(objgMaestraInfo, name)}.PDF"
                         Dim FileLocation As String = Path.Combine(FilePath, FilePDF)
 
@@ -1271,9 +1272,14 @@ Public Class CLS_MenuOption
                             param.Add("@gMaestraIds", objgMaestraInfo.ID.ToString)
 
                             Dim rptDoc As ReportDocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptSourcePath, param, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
-                            With rptDoc
-                                .ExportToDisk(ExportFormatType.PortableDocFormat, FileLocation)
-                            End With
+                            Try
+                                With rptDoc
+                                    .ExportToDisk(ExportFormatType.PortableDocFormat, FileLocation)
+                                End With
+                            Finally
+                                rptDoc.Close()
+                                rptDoc.Dispose()
+                            End Try
 
                         End If
 
