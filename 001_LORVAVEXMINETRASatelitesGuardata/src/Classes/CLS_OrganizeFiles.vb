@@ -13,7 +13,7 @@ Public Class CLS_OrganizeFiles
         Try
             Dim Info As New DirectoryInfo(InputDirectory)
             ' Files are skipped when their folder path contains Process anywhere, at any depth.
-            Dim FilesList As FileInfo() = Info.GetFiles("*.xml", SearchOption.AllDirectories).Where(Function(x) Not x.DirectoryName.Contains(Process)).ToArray()
+            Dim FilesList As FileInfo() = Info.GetFiles("*.xml", SearchOption.AllDirectories).Where(Function(x) String.IsNullOrEmpty(Process) OrElse Not x.DirectoryName.Contains(Process)).ToArray()
             If Not FilesList Is Nothing AndAlso FilesList.Length > 0 Then
                 For Each xmlFile As FileInfo In FilesList
                     Dim strXML As String = ReadTextFile(xmlFile.FullName)
@@ -159,7 +159,7 @@ Public Class CLS_OrganizeFiles
             clearDocument = clearDocument.Replace("Ã" & ChrW(&H98), "Ø")
             clearDocument = clearDocument.Replace("o;?", "")
             ' Tab, line feed and carriage return fall outside the removed ranges and are kept.
-            Dim strRegex As String = "[\x00-\x08\x0B\x0C\x0E-\x1F\x26]"
+            Dim strRegex As String = "[\x00-\x08\x0B\x0C\x0E-\x1F]"
             clearDocument = System.Text.RegularExpressions.Regex.Replace(clearDocument, strRegex, "", System.Text.RegularExpressions.RegexOptions.Compiled)
 
             Return clearDocument
@@ -215,9 +215,9 @@ Public Class CLS_OrganizeFiles
                     tPdf = Path.Combine(TargetDirectory, TargetName.Replace("xml", "pdf"))
                 End If
 
-                ' When source and target are the same string, nothing is done. Otherwise the
-                ' delete below would remove the source file itself.
-                If Not (String.Compare(FilePath, strPath) = 0) Then
+                ' When source and target are the same path, ignoring letter case, nothing is done.
+                ' Otherwise the delete below would remove the source file itself.
+                If Not (String.Compare(FilePath, strPath, True) = 0) Then
                     ' File.Move does not overwrite, so an existing target is deleted first.
                     ' Whatever was already at the target is lost.
                     If File.Exists(strPath) Then
@@ -253,7 +253,7 @@ Public Class CLS_OrganizeFiles
                     tPdf = Path.Combine(TargetDirectory, TargetName.Replace("xml", "pdf"))
                 End If
 
-                If Not (String.Compare(FilePath, strPath) = 0) Then
+                If Not (String.Compare(FilePath, strPath, True) = 0) Then
                     If File.Exists(strPath) Then
                         File.Delete(strPath)
                     End If
@@ -292,8 +292,8 @@ Public Class CLS_OrganizeFiles
                 ' Only folders below each immediate subfolder are listed. Files sitting directly
                 ' in InputDirectory or in its immediate subfolders are not reached.
                 For Each RfcPath As String In Directory.GetDirectories(strDir, "*", System.IO.SearchOption.AllDirectories)
-                    If RfcPath.Contains(Process) Then Continue For
-                    Dim FilesList As FileInfo() = New DirectoryInfo(RfcPath).GetFiles("*.xml", SearchOption.AllDirectories).Where(Function(x) Not x.DirectoryName.Contains(Process)).ToArray()
+                    If Not String.IsNullOrEmpty(Process) AndAlso RfcPath.Contains(Process) Then Continue For
+                    Dim FilesList As FileInfo() = New DirectoryInfo(RfcPath).GetFiles("*.xml", SearchOption.AllDirectories).Where(Function(x) String.IsNullOrEmpty(Process) OrElse Not x.DirectoryName.Contains(Process)).ToArray()
                     If Not FilesList Is Nothing AndAlso FilesList.Length > 0 Then
                         For Each xmlFile As FileInfo In FilesList
                             Dim strXML As String = ReadTextFile(xmlFile.FullName)
@@ -310,9 +310,9 @@ Public Class CLS_OrganizeFiles
                                         Dim strPathOutput As String = Path.Combine(OutputDirectory, key)
                                         If Not Directory.Exists(strPathOutput) Then Directory.CreateDirectory(strPathOutput)
                                         If Move Then
-                                            MoveToDirectory(xmlFile.FullName, OutputDirectory, Path.GetFileName(xmlFile.FullName), True)
+                                            MoveToDirectory(xmlFile.FullName, strPathOutput, Path.GetFileName(xmlFile.FullName), True)
                                         Else
-                                            CopyToDirectory(xmlFile.FullName, OutputDirectory, Path.GetFileName(xmlFile.FullName), True)
+                                            CopyToDirectory(xmlFile.FullName, strPathOutput, Path.GetFileName(xmlFile.FullName), True)
                                         End If
                                     Next
                                 End If
