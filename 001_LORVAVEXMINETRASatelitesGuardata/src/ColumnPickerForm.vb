@@ -158,11 +158,15 @@ Public NotInheritable Class ColumnPickerForm
 
                 For Each item As Char In value
                     allCharCount += 1
-                    If item = "#" Then isLastCharValue = True
+                    If item = "#" AndAlso Not isLastCharValue Then
+                        isLastCharValue = True
+                        lastvalue = item
+                        Continue For
+                    End If
 
                     If isLastCharValue Then
 
-                        If item = "#" And lastvalue.Contains("#") Then Throw New Exception(value_format)
+                        If item = "#" And lastvalue = "#" Then Throw New Exception(value_format)
 
                         lastvalue += item
                         If item = "#" Then
