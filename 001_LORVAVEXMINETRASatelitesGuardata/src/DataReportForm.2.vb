@@ -329,9 +329,10 @@ Partial Public NotInheritable Class DataReportForm
             gridViewFacturas().ExpandAllGroups()
 
         Catch ex As Exception
-            ' Errors are only written to the console, and GridControl2 keeps its previous data
+            ' Errors are shown in a message box, and GridControl2 keeps its previous data
             ' source.
-            Console.WriteLine(ex.Message)
+            MessageBox.Show(String.Format("Problema: {0}", ex.Message), "Error",
+                            MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
