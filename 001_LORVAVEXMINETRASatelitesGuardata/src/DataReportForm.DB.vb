@@ -44,7 +44,6 @@ Partial Public NotInheritable Class DataReportForm
                 _diotBusiness.ValidadorFacturas(_dataTableDetail)
                 _dataSet.Tables.Add(_dataTableDetail)
                 _dataSet.Tables.Add(Pagos)
-                _dataSet.Relations.Add(_dataRelationMain)
                 _backgroundCallback.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {
                                  .StepCustom = 20,
                                  .TableValue = _dataSet.Tables(0)
