@@ -310,7 +310,7 @@ Partial Public NotInheritable Class DataReportForm
         '
         'colNoPartida
         '
-        Me.colNoPartida.Caption = "Sucursal"
+        Me.colNoPartida.Caption = "No Partida"
         Me.colNoPartida.FieldName = "No.Partida"
         Me.colNoPartida.Name = "colNoPartida"
         Me.colNoPartida.OptionsColumn.ReadOnly = True
