@@ -111,8 +111,9 @@ Partial Public NotInheritable Class DataReportForm
 
     Private Sub ShowConfigAndReload(sender As Object, e As ItemClickEventArgs)
         Try
-            Dim configForm As New NForm
-            configForm.ShowDialog()
+            Using configForm As New NForm
+                configForm.ShowDialog()
+            End Using
             ' The configuration is reloaded after the dialog closes, so the next detail or export
             ' uses the new settings.
             Me.LoadDiotConfig()
