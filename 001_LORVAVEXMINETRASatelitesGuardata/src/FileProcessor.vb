@@ -257,7 +257,7 @@ Public NotInheritable Class FileProcessor
                     fDestinationPdf = System.IO.Path.Combine(pathDestino, fileName.Replace(My.Resources.Xml_ext, My.Resources.Pdf_ext))
                 End If
                 'Revisamos que no sea el mismo archivo
-                If String.Compare(pathOrigen, fDestination) <> 0 Then
+                If String.Compare(pathOrigen, fDestination, True) <> 0 Then
                     If File.Exists(fDestination) Then
                         ' File.Copy without the overwrite flag throws when the target exists, so
                         ' the old copy is deleted first.
@@ -303,7 +303,7 @@ Public NotInheritable Class FileProcessor
                     fDestinationPdf = System.IO.Path.Combine(pathDestino, fileName.Replace(My.Resources.Xml_ext, My.Resources.Pdf_ext))
                 End If
                 'Revisamos que no sea el mismo archivo
-                If String.Compare(pathOrigen, fDestination) <> 0 Then
+                If String.Compare(pathOrigen, fDestination, True) <> 0 Then
                     If File.Exists(fDestination) Then
                         File.Delete(fDestination)
                     End If
@@ -393,9 +393,9 @@ Public NotInheritable Class FileProcessor
                                         System.IO.Directory.CreateDirectory(fFolder)
                                     End If
                                     If buscaSubCarpetas Then
-                                        MoveFile(xml.FullName, pathDestinoArchivos, System.IO.Path.GetFileName(xml.FullName), True)
+                                        MoveFile(xml.FullName, fFolder, System.IO.Path.GetFileName(xml.FullName), True)
                                     Else
-                                        CopyFile(xml.FullName, pathDestinoArchivos, System.IO.Path.GetFileName(xml.FullName), True)
+                                        CopyFile(xml.FullName, fFolder, System.IO.Path.GetFileName(xml.FullName), True)
                                     End If
                                 Next
                             Next
