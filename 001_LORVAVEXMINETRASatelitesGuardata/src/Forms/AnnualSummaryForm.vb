@@ -70,7 +70,7 @@ Public Class AnnualSummaryForm
                 ' Only the sign is tested. The three money fields are chosen by caption, not field
                 ' name, and case is ignored, so the "IVA" caption matches "Iva". Renaming a
                 ' caption stops its colouring. The Comprobantes count is never coloured.
-                If Convert.ToInt64(e.Value) < 0 Then
+                If Convert.ToDecimal(e.Value) < 0 Then
                     e.Appearance.ForeColor = Color.Red
                 End If
             End If
