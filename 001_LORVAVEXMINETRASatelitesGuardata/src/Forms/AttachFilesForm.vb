@@ -83,10 +83,8 @@ Public Class AttachFilesForm
                     m_FilesAttachedinfo.Nombre = NameTextEdit.Text
                     m_FilesAttachedinfo.Descripcion = DescriptionTextEdit.Text
                     ' Only an id above zero counts as a stored file. The earlier file is deleted
-                    ' before the new one is read or saved.
-                    If m_FilesAttachedinfo.FileUploadedId > 0 Then
-                        loFiles.Delete(m_FilesAttachedinfo.FileUploadedId)
-                    End If
+                    ' only after the new one is saved.
+                    Dim oldFileId As Integer = m_FilesAttachedinfo.FileUploadedId
 
                     loFilesI = New CLS_FileAttachInfo
                     With loFilesI
@@ -116,6 +114,9 @@ Public Class AttachFilesForm
 
                     ' A result of zero or less keeps the dialog open and shows no message.
                     If Result > 0 Then
+                        If oldFileId > 0 Then
+                            loFiles.Delete(oldFileId)
+                        End If
                         MessageBox.Show("Informacion Guardada.")
                         Me.Close()
                     End If
