@@ -60,6 +60,7 @@ Partial Public Class BulkXmlImportForm
                 ' The form closes whether or not the user chose to open the company setup.
                 Me.Close()
                 Me.Dispose()
+                Return
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -241,8 +242,7 @@ Partial Public Class BulkXmlImportForm
     ''' </summary>
     Private Sub ImportXmlPathButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportProcesedPathButtonEdit.ButtonClick, ImportXmlPathButtonEdit.ButtonClick, ImportErrorPathButtonEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-            If (Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath)) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso (Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath)) Then
                 Dim ObjBotones As ButtonEdit = TryCast(sender, ButtonEdit)
                 ObjBotones.Text = FolderBrowserDialog1.SelectedPath
             End If
