@@ -198,13 +198,10 @@ Partial Public Class BulkXmlImportForm
                                 Dim ExecReport As String = String.Empty
                                 Dim XMLvalidator As New CLS_IoXMLBAL
                                 XMLvalidator.FacturakInfo = CompaniaInfo
-                                ' A non-empty ResultMessage from ImportDocument is thrown outside
-                                ' the per-file Try. It reaches the method's outer Catch, which
-                                ' ends the whole import without logging that file.
+                                ' A non-empty ResultMessage from ImportDocument is thrown inside
+                                ' the per-file Try, so that file is logged as failed and the
+                                ' import goes on with the next one.
                                 Dim DTResults As DataRow = ImportDocument(GeneralConfig, Archivo("File"), ErrorImportPath, NewBitacora)
-                                If Not String.IsNullOrEmpty(DTResults("ResultMessage").ToString) Then
-                                    Throw New Exception(DTResults("ResultMessage").ToString)
-                                End If
 
 
                                 Try
@@ -213,9 +210,13 @@ Partial Public Class BulkXmlImportForm
                                     SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1}", ArchivosProcesados, XmlFilesList.Count))
                                     cEBook = Archivo("File")
 
+                                    If Not String.IsNullOrEmpty(DTResults("ResultMessage").ToString) Then
+                                        Throw New Exception(DTResults("ResultMessage").ToString)
+                                    End If
+
                                     Dim ResultDT As DataRow() = ListadoDeUUIDinGuardata.Select(String.Format("UUID='{0}'", DTResults("UUID")))
 
-                                    If ResultDT.Count > 0 Then
+                                    If ResultDT.Count > 0 OrElse ListaDeUUID.Contains(DTResults("UUID").ToString) Then
                                         DTResults("ResultMessage") = String.Format("Ya existe el comprobante {0}-{1}", DTResults("Serie"), DTResults("Folio"))
                                         DTResults("IsValid") = 2
 
@@ -225,9 +226,8 @@ Partial Public Class BulkXmlImportForm
                                         Throw New Exception("El comprobante ya existe")
                                     End If
 
-                                    ' When IsValid returns False nothing is built and no exception
-                                    ' is raised, so ExecReport stays empty and the Finally handles
-                                    ' the file as a success.
+                                    ' When IsValid returns False nothing is built and an exception
+                                    ' is raised, so the Finally logs the file as failed.
                                     If XMLvalidator.IsValid(cEBook) Then
                                         DTResults("ResultMessage") = "Procesando.."
                                         Dim NewComprobante3_3 As New Facturak.EntityObjects.cfdv3_3.Comprobante
@@ -278,13 +278,13 @@ Partial Public Class BulkXmlImportForm
                                         ' Each list is taken only from the Comprobante loaded for
                                         ' the matching version. The other object stays a fresh
                                         ' empty instance.
-                                        Dim ListadoImpTrasladados As List(Of CLS_gTrasladosInfo) = If(VersionXML = "3.2", gDal.GetImpuestosTrasladados32G(NewComprobante32), gDal.GetImpuestosTrasladados33G(NewComprobante3_3))
-                                        Dim ListadoImpRetenidos As List(Of CLS_gRetencionesInfo) = If(VersionXML = "3.2", gDal.GetImpuestosRetenidos32G(NewComprobante32), gDal.GetImpuestosRetenidos33G(NewComprobante3_3))
+                                        Dim ListadoImpTrasladados As List(Of CLS_gTrasladosInfo) = If(VersionXML = "3.3", gDal.GetImpuestosTrasladados33G(NewComprobante3_3), gDal.GetImpuestosTrasladados32G(NewComprobante32))
+                                        Dim ListadoImpRetenidos As List(Of CLS_gRetencionesInfo) = If(VersionXML = "3.3", gDal.GetImpuestosRetenidos33G(NewComprobante3_3), gDal.GetImpuestosRetenidos32G(NewComprobante32))
                                         ' PagosList is Nothing for non-3.3 files. Its Count is
                                         ' only read inside the 3.3 branch below.
                                         Dim PagosList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago) = If(VersionXML = "3.3", gDal.GetPagosG(cEBook), Nothing)
 
-                                        If VersionXML = "3.2" Then
+                                        If VersionXML <> "3.3" Then
                                             Reporte = ActualBook.BuildDataBooksG(NewgMaestra, NewComprobanteInfo, ListadoImpTrasladados, ListadoImpRetenidos, PagosList,
                                                                                  ComplementoComercioExterior, cEBook, AddendaNumOrden_Info, ValesDeDespensa_Info)
 
@@ -626,6 +626,8 @@ Partial Public Class BulkXmlImportForm
                                             ComponentsBAL.FillAdditionalBooks(NewgMaestra.Origen, cEBook, ClientsDataset, SuppliersDataset, TrabajadorDataset, ProductDataset, SupplierProductDataset, TrabajadorProductDataset)
                                         Catch ex As Exception
                                         End Try
+                                    Else
+                                        Throw New Exception("El archivo XML no es válido")
                                     End If
                                 Catch ex As Exception
                                     ' The error is cut to 100 characters with "..." before it
@@ -710,6 +712,7 @@ Partial Public Class BulkXmlImportForm
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
         Finally
 
