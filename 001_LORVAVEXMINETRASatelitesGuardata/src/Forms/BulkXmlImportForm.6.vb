@@ -21,7 +21,7 @@ Namespace Forms
         ''' reports a problem or the UUID already exists. Otherwise it builds master, voucher, tax,
         ''' payment and payroll rows in in-memory tables, saves a log entry, and then inserts all
         ''' tables in one bulk call. Exceptions that escape the inner steps are caught by the outer
-        ''' handler and discarded.
+        ''' handler and shown to the user.
         ''' </summary>
         Private Sub ImportarXMLBULKNormal(ByVal FilePath As String, ByVal MoveXML As Boolean)
             Try
@@ -139,7 +139,7 @@ Namespace Forms
                         .FacturakInfo = CompaniaInfo
                     }
                     ' A non-empty ResultMessage from ImportDocument rejects the file. The throw
-                    ' reaches the outer handler, which discards it, so no log entry is saved and
+                    ' reaches the outer handler, which shows it, so no log entry is saved and
                     ' nothing is inserted.
                     Dim newrow As DataRow = Me.ImportDocument(configgeneraleInfo, FilePath, ErrorPath, LogEntity)
 
@@ -164,7 +164,7 @@ Namespace Forms
                                 Throw New System.Exception("El comprobante ya existe")
                             Else
 
-                                ' A file that fails this check builds no records and raises no
+                                ' A file that fails this check builds no records and raises an
                                 ' exception. DocumentosInsertados stays empty, so the bulk insert
                                 ' is skipped.
                                 If XMLBusiness.IsValid(FileToProcessFullPath) Then
@@ -341,7 +341,7 @@ Namespace Forms
                                         ds.ReadXml(FileToProcessFullPath)
                                         Dim nom_ds_list As New List(Of CoreFoundation.eBook.BusinessLayer.CLS_BookDataset)
                                         Dim strVersion As String = String.Empty
-                                        If ds IsNot Nothing And ds.Tables.Contains("Nomina") And ds.Tables("Nomina").Rows.Count > 0 Then
+                                        If ds IsNot Nothing AndAlso ds.Tables.Contains("Nomina") AndAlso ds.Tables("Nomina").Rows.Count > 0 Then
                                             If ds.Tables("Nomina").Columns.Contains("Version") Then
                                                 ' Only the first Nomina row's Version is checked.
                                                 ' "1.2" yields a list of datasets. Any other value
@@ -598,6 +598,8 @@ Namespace Forms
                                     Catch ex As Exception
 
                                     End Try
+                                Else
+                                    Throw New Exception("No se reconoce como archivo válido.")
                                 End If
                             End If
                         Catch ex As Exception
@@ -675,10 +677,13 @@ Namespace Forms
                             ValidarDocumentosBULK(GMaestraDT)
                         End If
 
+                    Else
+                        Throw New Exception(resultado_insert)
                     End If
 
                 End If
             Catch ex As Exception
+                XtraMessageBox.Show(ex.Message)
             End Try
 
         End Sub
