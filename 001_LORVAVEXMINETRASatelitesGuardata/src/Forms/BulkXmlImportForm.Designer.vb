@@ -219,7 +219,7 @@ Partial Class BulkXmlImportForm
         ' 
         DirectoryBarButtonItem.Caption = "Directorio"
         DirectoryBarButtonItem.Id = 13
-        DirectoryBarButtonItem.ImageOptions.LargeImageIndex = 6
+        DirectoryBarButtonItem.ImageOptions.LargeImageIndex = 5
         DirectoryBarButtonItem.Name = "DirectoryBarButtonItem"
         ' 
         ' RibbonPageGroup3
