@@ -158,6 +158,10 @@ Partial Public Class ComprobanteImportForm
                 Exit Sub
             End If
 
+            If WSBackgroundWorker.IsBusy Then
+                Exit Sub
+            End If
+
             ' Every run starts from an empty table, which drops the rows of the previous import.
             m_DataSource = CreateSourceTable()
 
@@ -352,28 +356,30 @@ Partial Public Class ComprobanteImportForm
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
 
-        ' If neither RFC belongs to a registered company, the record is imported once into the
-        ' current database.
-        If Cconn = "" AndAlso Rconn = "" Then
-            Import(Row, BitacoraInfo)
-        End If
-        ' Each matched side imports separately. A record whose issuer and receiver are both
-        ' registered is imported twice, once per database.
-        If Cconn <> "" Then
-            CONFIG.SystemConnectionString = Cconn
-            Import(Row, BitacoraInfo)
-        End If
-        If Rconn <> "" Then
-            CONFIG.SystemConnectionString = Rconn
-            Import(Row, BitacoraInfo)
-        End If
-
-        ' This must stay after every Import call, or later work would run against the last
-        ' company's database.
-        CONFIG.SystemConnectionString = SystemConnStr
+        Try
+            ' If neither RFC belongs to a registered company, the record is imported once into the
+            ' current database.
+            If Cconn = "" AndAlso Rconn = "" Then
+                Import(Row, BitacoraInfo)
+            End If
+            ' Each matched side imports separately. A record whose issuer and receiver are both
+            ' registered in different databases is imported twice, once per database.
+            If Cconn <> "" Then
+                CONFIG.SystemConnectionString = Cconn
+                Import(Row, BitacoraInfo)
+            End If
+            If Rconn <> "" AndAlso Rconn <> Cconn Then
+                CONFIG.SystemConnectionString = Rconn
+                Import(Row, BitacoraInfo)
+            End If
+        Finally
+            ' This must stay after every Import call, or later work would run against the last
+            ' company's database.
+            CONFIG.SystemConnectionString = SystemConnStr
+        End Try
     End Sub
 
 
