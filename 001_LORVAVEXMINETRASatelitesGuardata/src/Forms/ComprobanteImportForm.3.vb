@@ -62,7 +62,7 @@ Namespace Forms
                                     End If
 
                                     ' Children below are keyed on this id. When it is 0 or less,
-                                    ' nothing else is saved and the row keeps "Procesando..".
+                                    ' nothing else is saved and an exception is raised.
                                     Dim IdgMaestra As Integer = BalgMaestra.Save(oDatagMaestra, Row.Item("FullFileName"), Nothing)
                                     'SI SE GUARDO gMaestraInfo, INSERTO EL PADRE gComprobanteInfo
                                     If IdgMaestra > 0 Then
@@ -98,6 +98,8 @@ Namespace Forms
                                             Row.Item("IdgMaestra") = IdgMaestra
                                             BitacoraInfo.Message = Row.Item("ResultMessage")
                                         End If
+                                    Else
+                                        Throw New Exception("No he podido guardar la informacion de gMaestraInfo")
                                     End If
                                 End If
                             ElseIf Row.Item("Version") = 3.2 Then
@@ -207,6 +209,8 @@ Namespace Forms
                                             Row.Item("IdgMaestra") = IdgMaestra
                                             BitacoraInfo.Message = Row.Item("ResultMessage")
                                         End If
+                                    Else
+                                        Throw New Exception("No he podido guardar la informacion de gMaestraInfo")
                                     End If
                                 End If
                             ElseIf Row.Item("Version") = 3.3 Then
