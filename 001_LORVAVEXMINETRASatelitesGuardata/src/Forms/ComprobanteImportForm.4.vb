@@ -33,7 +33,6 @@ Partial Public Class ComprobanteImportForm
         Dim Cfd As DataSet = New DataSet
         Cfd.ReadXml(reader)
         Dim maestraObj As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
-        Dim uuid As String = maestraObj.uuid
 
         ' The typed document is loaded from the file itself, so its taxes, concepts and payment
         ' type are read independently of the stripped text above.
@@ -42,6 +41,7 @@ Partial Public Class ComprobanteImportForm
         If maestraObj Is Nothing Then
             Throw New Exception("No he podido crear el objeto gMaestraInfo")
         End If
+        Dim uuid As String = maestraObj.uuid
         ' Replaces the discount from the row with the one computed from the document's header and
         ' concepts.
         maestraObj.Descuento = GetDescuento33(c)
@@ -81,7 +81,7 @@ Partial Public Class ComprobanteImportForm
             BAL_A_C.FillAdditionalBooks(maestraObj.Origen, Row("FullFileName"), vAdicionales)
         End If
 
-        If colletionRecibos IsNot Nothing Then
+        If colletionRecibos IsNot Nothing AndAlso colletionRecibos.Count > 0 Then
             If colletionRecibos.Count > 0 Then
 
                 For Each RI In colletionRecibos
@@ -197,6 +197,7 @@ Partial Public Class ComprobanteImportForm
                     End If
 
                     gMaestraId = gMaestraBAL.Save(maestraObj, Row("FullFileName"), Nothing)
+                    If gMaestraId <= 0 Then Throw New Exception("No he podido guardar la informacion de gMaestraInfo")
 
                     Dim gComprtobanteObjPago As CLS_gComprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(Row, gMaestraId, "3.3", "")
 
@@ -310,6 +311,8 @@ Partial Public Class ComprobanteImportForm
                 BitacoraInfo.IdgMaestra = maestraId
                 Row("IdgMaestra") = maestraId
                 BitacoraInfo.Message = Row("ResultMessage")
+            Else
+                Throw New Exception("No he podido guardar la informacion de gMaestraInfo")
             End If
         End If
     End Sub
@@ -322,8 +325,8 @@ Partial Public Class ComprobanteImportForm
 
         Dim base = New CLS_gMaestraBAL
         Dim maestraObj As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
-        maestraObj.ID = Row("IdgMaestra")
         If Not maestraObj Is Nothing Then
+            maestraObj.ID = Row("IdgMaestra")
             Dim bEsVigente As Boolean = True
             Dim bExisteCambio As Boolean = False
             Dim iCont_Vigentes As Integer = 0
@@ -418,7 +421,7 @@ Partial Public Class ComprobanteImportForm
 
                 ' Progress starts at 0/N and is updated after each entry. The wait form shows the
                 ' value from before the current document.
-                MessagePercentage = String.Format("{0}/{1}", indexListaXML, Resultado.Lista.Count)
+                MessagePercentage = String.Format("{0}/{1}", indexListaXML, If(Resultado.Lista Is Nothing, 0, Resultado.Lista.Count))
                 saveLog(String.Format("Mensaje: {0}", String.Format("{0} - {1}", Resultado.Tipo, Resultado.Fecha.ToShortDateString)), "INFO")
 
 
