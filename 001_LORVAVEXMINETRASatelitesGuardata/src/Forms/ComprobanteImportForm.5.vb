@@ -80,8 +80,10 @@ Partial Public Class ComprobanteImportForm
 
             XMLALEN = New List(Of ListaXML)
             ErrorQuery = New List(Of DateTime)
-            CancelBarButtonItem.Enabled = True
-            ImportDayBarButtonItem.Enabled = False
+            Me.Invoke(New MethodInvoker(Sub()
+                                            CancelBarButtonItem.Enabled = True
+                                            ImportDayBarButtonItem.Enabled = False
+                                        End Sub))
             SplashScreenManager2.ShowWaitForm()
             SplashScreenManager2.SetWaitFormCaption("Obteniendo información")
 
@@ -96,11 +98,19 @@ Partial Public Class ComprobanteImportForm
             Dim Cont As Integer = 0
 
             While dtInicio <= dtFinal
+                If CancelImport OrElse WSBackgroundWorker.CancellationPending Then
+                    e.Cancel = True
+                    Exit While
+                End If
                 Dim SI_ListaXML_OBClient As SI_ListaXML_OBClient = ConnectionWS()
+                If SI_ListaXML_OBClient Is Nothing Then
+                    Exit While
+                End If
                 If (TipoDocumentoLookUpEdit.EditValue = "ALL") Then
 
                     Try
                         For Each row As DataRow In dsTiposDocumentos.HeaderTable.Rows
+                            If CancelImport OrElse WSBackgroundWorker.CancellationPending Then Exit For
                             Try
                                 If row("TypeDocument").Equals("ALL") Then Continue For
 
@@ -180,6 +190,11 @@ Partial Public Class ComprobanteImportForm
                     End Try
 
                 End If
+                Try
+                    SI_ListaXML_OBClient.Close()
+                Catch
+                    SI_ListaXML_OBClient.Abort()
+                End Try
             End While
 
         Catch threadAbort As Threading.ThreadAbortException
@@ -265,8 +280,8 @@ Partial Public Class ComprobanteImportForm
                             FiniTextEdit.EditValue = DateTime.Today.AddDays(Integer.Parse(ds.Tables(0).Rows(0).Item("Dias") * -1))
                             FfinTextEdit.EditValue = DateTime.Now
                         Else
-                            FiniTextEdit.EditValue = IIf(Not ds.Tables(0).Rows(0).IsNull("FechaInicio"), DateTime.Parse(ds.Tables(0).Rows(0).Item("FechaInicio")), Nothing)
-                            FfinTextEdit.EditValue = IIf(Not ds.Tables(0).Rows(0).IsNull("FechaFin"), DateTime.Parse(ds.Tables(0).Rows(0).Item("FechaFin")), DateTime.Now)
+                            FiniTextEdit.EditValue = If(Not ds.Tables(0).Rows(0).IsNull("FechaInicio"), CObj(DateTime.Parse(ds.Tables(0).Rows(0).Item("FechaInicio"))), Nothing)
+                            FfinTextEdit.EditValue = If(Not ds.Tables(0).Rows(0).IsNull("FechaFin"), DateTime.Parse(ds.Tables(0).Rows(0).Item("FechaFin")), DateTime.Now)
                         End If
 
                         TipoDocumentoLookUpEdit.EditValue = "ALL"
