@@ -108,9 +108,9 @@ Partial Public Class ComprobanteImportForm2
 
                 Finally
 
-                    ' Both flags are restored whether setup succeeded or failed, so an exception
-                    ' cannot leave the screen with events disabled.
-                    bStart = True
+                    ' Events are re-enabled whether setup succeeded or failed, so an exception
+                    ' cannot leave the screen with events disabled. The start guard stays off.
+                    bStart = False
                     bEnableEvents = True
 
                     Me.SetProgramMessage("")
