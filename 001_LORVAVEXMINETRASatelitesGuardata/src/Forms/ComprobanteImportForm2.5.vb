@@ -53,13 +53,11 @@ Partial Public Class ComprobanteImportForm2
             '---------------------------------------------------
 
             Dim GmaestraInfo As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            If GmaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
             Dim uuid As String = GmaestraInfo.uuid
             ' This reads the original file, not the cleaned string, so complements and concept
             ' discounts are still available.
             Dim _3_3 As Facturak.EntityObjects.cfdv3_3.Comprobante = Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CType(Row!FullFileName, String))
-
-
-            If GmaestraInfo Is Nothing Then Throw New Exception("No he podido crear el objeto gMaestraInfo")
 
             ' se obtiene el descuento del CFDI
             GmaestraInfo.Descuento = Convert.ToDouble(GetDescuento33(_3_3))
@@ -209,6 +207,7 @@ Partial Public Class ComprobanteImportForm2
                             End If
 
                             _Id = CLS_gMaestraBAL.Save(GmaestraInfo, Row!FullFileName)
+                            If _Id <= 0 Then Throw New Exception("No he podido guardar el registro maestro del pago.")
 
                             Dim gComprobanteInfo As CLS_gComprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(Row, _Id, "3.3")
 
@@ -359,10 +358,9 @@ Partial Public Class ComprobanteImportForm2
     Private Sub ImportXMLRecibidasEdit_ButtonClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibidasEdit.ButtonClick
         Try
             '--- folderHmtlViaBrowseDlg ---
-            FolderBrowserDialog1.ShowDialog()
-            ' The dialog result is not checked. After Cancel, SelectedPath keeps its earlier
-            ' value, and both buttons share this dialog, so one field can receive the path chosen
-            ' for the other.
+            If FolderBrowserDialog1.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+            ' After Cancel, SelectedPath keeps its earlier value, and both buttons share this
+            ' dialog, so the field is only filled when the dialog returns OK.
             If FolderBrowserDialog1.SelectedPath IsNot Nothing Then
                 If FolderBrowserDialog1.SelectedPath <> "" Then
                     ' sender is the ButtonEdit that raised the event, so the path goes into the
@@ -379,7 +377,7 @@ Partial Public Class ComprobanteImportForm2
     Private Sub ImportXMLRecibosEdit_ButtonClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibosEdit.ButtonClick
         Try
             '--- folderHmtlViaBrowseDlg ---
-            FolderBrowserDialog1.ShowDialog()
+            If FolderBrowserDialog1.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
             If FolderBrowserDialog1.SelectedPath IsNot Nothing Then
                 If FolderBrowserDialog1.SelectedPath <> "" Then
                     Dim varEdit As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
@@ -404,10 +402,10 @@ Partial Public Class ComprobanteImportForm2
 
         Dim CLS_gMaestraBAL As New CLS_gMaestraBAL With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
         Dim gMaestraInfo As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
-        ' Row must already carry IdgMaestra from a successful import.
-        gMaestraInfo.ID = Row.Item("IdgMaestra")
 
         If gMaestraInfo IsNot Nothing Then
+            ' Row must already carry IdgMaestra from a successful import.
+            gMaestraInfo.ID = Row.Item("IdgMaestra")
 
 
             Dim bEstado = True 'EstadoCFDI
