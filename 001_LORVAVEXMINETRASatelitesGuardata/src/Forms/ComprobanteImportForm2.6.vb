@@ -112,10 +112,12 @@ Namespace Forms
                         Return True
                     End If
                 End If
-            Catch
+            Catch ex As Exception
+                saveLog($"ChangeConfig99Connection({ProjectId}): {ex.Message}", "ERROR")
             End Try
 
-            Return False
+            ' A failed change still counts when the connection already points at that project.
+            Return ProjectId > 0 AndAlso PROCNASA.GLOBAL.CONFIG.ProjectCode = CStr(ProjectId)
         End Function
 
         ''' <summary>
@@ -164,11 +166,12 @@ Namespace Forms
                 ' open the file.
                 If Not System.IO.File.Exists(filePath) Then System.IO.File.Create(filePath).Dispose()
 
-                Dim writer As StreamWriter = System.IO.File.AppendText(filePath)
-                writer.Write($"{DateTime.Now} [{type}]:{Message}")
-                writer.WriteLine()
-                writer.Flush()
-                writer.Close()
+                Using writer As StreamWriter = System.IO.File.AppendText(filePath)
+                    writer.Write($"{DateTime.Now} [{type}]:{Message}")
+                    writer.WriteLine()
+                    writer.Flush()
+                    writer.Close()
+                End Using
             Catch
             End Try
         End Sub
@@ -198,7 +201,7 @@ Namespace Forms
                     ' The single-company path reads only Emitidas. Recibidas, Recibos and MoveXML
                     ' are not used here, and ImportListFiles always receives False.
                     If (ProjectId > 0) Then
-                        ChangeConfig99Connection(ProjectId)
+                        If Not ChangeConfig99Connection(ProjectId) Then Throw New Exception($"No se pudo cambiar la conexión al proyecto {ProjectId}")
                         CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "CAPTIONFORM", .MssgGral = $"{strRFC} - {PROCNASA.GLOBAL.CONFIG.ProjectName}"})
 
                         OrganizeFiles.GetFiles(CallBack, Emitidas, fechaInicio, fechaFin)
@@ -235,7 +238,7 @@ Namespace Forms
                                 ' while it runs.
                                 For Each eFact As CLS_gConfigMultiempresa_Info In EmpresasProjectsConfig
                                     If (eFact.IdProject > 0) Then
-                                        ChangeConfig99Connection(eFact.IdProject)
+                                        If Not ChangeConfig99Connection(eFact.IdProject) Then Continue For
                                         CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "CAPTIONFORM", .MssgGral = $"{eFact.RFC} - {PROCNASA.GLOBAL.CONFIG.ProjectName}"})
 
                                         Dim info As New CLS_BitacoraMultiempresa_Info() With {
@@ -279,7 +282,7 @@ Namespace Forms
 
                                 For Each eFact As CLS_gConfigMultiempresa_Info In EmpresasProjectsConfig
                                     If (eFact.IdProject > 0) Then
-                                        ChangeConfig99Connection(eFact.IdProject)
+                                        If Not ChangeConfig99Connection(eFact.IdProject) Then Continue For
                                         CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "CAPTIONFORM", .MssgGral = $"{eFact.RFC} - {PROCNASA.GLOBAL.CONFIG.ProjectName}"})
 
                                         Dim info As New CLS_BitacoraMultiempresa_Info() With {
@@ -316,7 +319,7 @@ Namespace Forms
 
                                 For Each eFact As CLS_gConfigMultiempresa_Info In EmpresasProjectsConfig
                                     If (eFact.IdProject > 0) Then
-                                        ChangeConfig99Connection(eFact.IdProject)
+                                        If Not ChangeConfig99Connection(eFact.IdProject) Then Continue For
                                         CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "CAPTIONFORM", .MssgGral = $"{eFact.RFC} - {PROCNASA.GLOBAL.CONFIG.ProjectName}"})
 
                                         Dim info As New CLS_BitacoraMultiempresa_Info() With {
