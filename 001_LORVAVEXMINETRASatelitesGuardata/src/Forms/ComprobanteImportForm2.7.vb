@@ -58,12 +58,13 @@ Namespace Forms
                     Dim TotalProcesados As Integer = 0
                     SetProgramMessage("Inicia el ciclo entre los documentos...")
                     Bitacora.NumBuscados = ListFiles.Count
-                    Bitacora.FechaTerminacion = Date.Now
                     Dim DetailList As List(Of CLS_BitacoraMultiempresa_Info.detailsInfo) = New List(Of CLS_BitacoraMultiempresa_Info.detailsInfo)
 
 
                     For Each fileDocument As FileInfo In ListFiles
                         Dim detailed As New CLS_BitacoraMultiempresa_Info.detailsInfo
+                        Dim rowAdded As Boolean = False
+                        UUID = String.Empty
                         Try
                             ' After 10001 files, the loop pauses 5 seconds and restarts the count.
                             ' For example, the pause comes before file 10002, then again before
@@ -84,7 +85,11 @@ Namespace Forms
 
                             Dim BitacoraInfo As CLS_BitacoraInfo = Nothing
                             Dim RowDocument As DataRow = GetRowDocument(GeneralConfig, fileDocument.FullName, ErrorPath, BitacoraInfo)
+                            ' The UUID is kept outside the Try so the Catch can still fill the
+                            ' detail with this file's UUID.
+                            UUID = RowDocument("uuid").ToString
                             CallBack.FireEvent(New BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "NEWROW", .Obj = RowDocument})
+                            rowAdded = True
                             ImportComprobante(RowDocument, indexRow, BitacoraInfo, ProcessedPath, ErrorPath)
 
                             ' A null ResultMessage becomes empty, so that file falls to the error
@@ -106,10 +111,6 @@ Namespace Forms
                                 End With
                             End If
 
-
-                            ' The UUID is kept outside the Try so the Catch can still fill the
-                            ' detail.
-                            UUID = RowDocument("uuid")
 
                             DetailList.Add(detailed)
                             ' Success is counted from the message text, case-insensitively, not
@@ -133,6 +134,7 @@ Namespace Forms
                             Dim ErrorFolder As String = Path.Combine(ErrorPath, New DirectoryInfo(Path.GetDirectoryName(fileDocument.FullName)).Name)
                             OrganizeFiles.CopyToDirectory(fileDocument.FullName, ErrorFolder, Path.GetFileName(fileDocument.FullName), True)
                             saveLog(String.Format("{0}: {1}", fileDocument.FullName, ex.Message), "ERROR")
+                            contError += 1
                             If (Not (detailed Is Nothing)) Then
                                 With detailed
                                     .RealizadoPor = gUsuario.Nombre
@@ -143,14 +145,15 @@ Namespace Forms
                                     .Status = "ERROR"
                                     .FechaCreacion = Date.Parse(fileDocument.CreationTime)
                                 End With
+                                If Not DetailList.Contains(detailed) Then DetailList.Add(detailed)
                             End If
 
                         Finally
-                            ' This runs once per file, even on failure, so rowTotal advances by
-                            ' exactly one per file.
+                            ' This runs once per file, even on failure, and rowTotal advances by
+                            ' one only when the file's row was added.
                             TotalProcesados += 1
                             CallBack.FireEvent(New BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "FOCUSROW", .IntValue = rowTotal})
-                            rowTotal += 1
+                            If rowAdded Then rowTotal += 1
                         End Try
                         ' Counts and details are reassigned on every pass, so Bitacora always
                         ' reflects the files handled so far.
@@ -164,6 +167,7 @@ Namespace Forms
 
 
                     If (Not (Bitacora Is Nothing)) Then
+                        Bitacora.FechaTerminacion = Date.Now
                         BitacoraMultiempresaBAL.Save(Bitacora)
                     Else
                         saveLog("No se ha guardado correctamente", "Error")
