@@ -279,6 +279,10 @@ Public Class ConfigEditForm
                         Next
                     Else
                         objInfo = objBAL.GetEntityObject(m_IdConf)
+                        objInfo.Procedure_Name = TextEditNombre.EditValue
+                        bookVirtsal = bookctrl.GetBook(ComboBoxEditBooksVirtuales.EditValue)
+                        objInfo.Origin_Book = ComboBoxEditBooksVirtuales.EditValue
+                        objInfo.Book_ID_Origin = bookVirtsal.Id
                         objCtrlImportVirtual.Detalle = New List(Of CLS_gConf_ImportVirtualDETInfo)
                         ' A stored detail is kept when its master field is still mapped. It takes
                         ' the origin field of the first grid row with that master field. Otherwise
@@ -367,6 +371,7 @@ Public Class ConfigEditForm
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -382,7 +387,7 @@ Public Class ConfigEditForm
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
