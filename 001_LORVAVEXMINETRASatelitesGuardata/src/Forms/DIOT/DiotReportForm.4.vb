@@ -64,11 +64,12 @@ Partial Public Class DiotReportForm
             If SelectedRows IsNot Nothing AndAlso SelectedRows.Length > 0 Then
                 Dim FilePath As String = CLS_Directory.SelectPath()
                 If Not String.IsNullOrEmpty(FilePath) Then
-                    ' SelectedRows is captured before the thread starts, so changing the selection
-                    ' during the download does not change which rows are saved.
+                    ' The selected rows are resolved to data rows before the thread starts, so changing
+                    ' the selection or the grid during the download does not change which rows are saved.
+                    Dim dtRows As DataRow() = Array.ConvertAll(Of Integer, DataRow)(SelectedRows, Function(r) FacturasGridView.GetDataRow(r))
                     Callback.RunMethod(New Threading.Thread(New Threading.ThreadStart(Sub()
                                                                                            For x As Integer = 0 To SelectedRows.Length - 1
-                                                                                               Dim dtRow As DataRow = FacturasGridView.GetDataRow(SelectedRows(x))
+                                                                                               Dim dtRow As DataRow = dtRows(x)
                                                                                                ' Rows missing Uuid, AbsolutePath or FileXML are
                                                                                                ' skipped silently. FINISHED is still fired even if
                                                                                                ' no file was written.
@@ -95,9 +96,10 @@ Partial Public Class DiotReportForm
         Try
             Dim SelectedRows As Integer() = FacturasGridView.GetSelectedRows()
             If SelectedRows.Length > 0 Then
+                Dim dtRows As DataRow() = Array.ConvertAll(Of Integer, DataRow)(SelectedRows, Function(r) FacturasGridView.GetDataRow(r))
                 Callback.RunMethod(New Threading.Thread(New Threading.ThreadStart(Sub()
                                                                                       For x As Integer = 0 To SelectedRows.Length - 1
-                                                                                          Dim dtRow As DataRow = FacturasGridView.GetDataRow(SelectedRows(x))
+                                                                                          Dim dtRow As DataRow = dtRows(x)
                                                                                           Dim strReportFileName = CStr(dtRow("ReportFileName"))
 
                                                                                       Next
