@@ -348,9 +348,16 @@ Partial Public Class DiotReportForm
                                     FormulasCollection.Add("@gMaestraIds", gMaestraInfo.ID.ToString())
                                     Dim CrystalReportDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument = WinForms.eBook.CLS_Report.LoadRPT(RPTFilePath, FormulasCollection, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
 
-                                    With CrystalReportDoc
-                                        .ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, ReportPath)
-                                    End With
+                                    Try
+                                        With CrystalReportDoc
+                                            .ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, ReportPath)
+                                        End With
+                                    Finally
+                                        If CrystalReportDoc IsNot Nothing Then
+                                            CrystalReportDoc.Close()
+                                            CrystalReportDoc.Dispose()
+                                        End If
+                                    End Try
 
                                 End If
                             End If
@@ -358,6 +365,8 @@ Partial Public Class DiotReportForm
                         indexExport += 1
                     Next
                     Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "FINISHED", .MssgGral = "Proceso Finalizado"})
+                Else
+                    Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "FINISHED", .MssgGral = "Debe seleccionar por lo menos un registro"})
                 End If
 
             Else
