@@ -165,25 +165,28 @@ Partial Public Class DiotReportForm
 
     Private Sub FacturasPivotGridControl_CellDoubleClick(ByVal sender As Object, ByVal e As PivotCellEventArgs)
         ' To display real data, use the CreateDrillDownDataSource method of the selected cell.
+        Dim drillDownForm As XtraForm = Nothing
         Try
             Dim dataSource = e.CreateDrillDownDataSource()
             ' To display the underlying data, create a custom form to host the grid control,
             ' bind the grid control to the data source and show the form.
-            Dim drillDownForm = CreateDrillDownForm(dataSource)
+            drillDownForm = CreateDrillDownForm(dataSource)
             drillDownForm.ShowDialog()
             ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
             drillDownForm.Dispose()
         Catch ex As Exception
-            ' Errors are only written to the console, and the user sees nothing.
-            Console.WriteLine(ex.Message)
+            ' Errors release the form and are shown to the user.
+            If drillDownForm IsNot Nothing Then drillDownForm.Dispose()
+            MessageBox.Show(String.Format("FacturasPivotGridControl_CellDoubleClick: {0}", ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 #End Region
 
 #Region "   Actualizacion del DGI   "
     Private Sub CuentasBarButtonItem_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles CuentasBarButtonItem.ItemClick
-        Dim frmAux As New xSYSALIX480010
-        frmAux.ShowDialog()
+        Using frmAux As New xSYSALIX480010
+            frmAux.ShowDialog()
+        End Using
     End Sub
 #End Region
 End Class
