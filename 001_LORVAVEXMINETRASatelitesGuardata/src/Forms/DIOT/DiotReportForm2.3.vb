@@ -253,8 +253,9 @@ Namespace Forms.DIOT
 
         Private Sub settingsBarButtonItem_ItemClick(sender As Object, e As ItemClickEventArgs) Handles settingsBarButtonItem.ItemClick
             Try
-                Dim frm As New DiotSettingsForm
-                frm.ShowDialog()
+                Using frm As New DiotSettingsForm
+                    frm.ShowDialog()
+                End Using
                 ' The configuration is reloaded after the settings dialog closes, so the next view
                 ' or preview uses the new origin.
                 GetConfig()
@@ -491,7 +492,7 @@ Namespace Forms.DIOT
 
         Private Sub TipoComprobantePivotGridField_SummaryTypeChanged(sender As Object, e As EventArgs) Handles TipoComprobantePivotGridField.SummaryTypeChanged
             Dim value = sender
-            MessageBox.Show(sender)
+            MessageBox.Show(sender.ToString())
         End Sub
 
 
