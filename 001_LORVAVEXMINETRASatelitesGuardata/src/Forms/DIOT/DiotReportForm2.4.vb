@@ -113,7 +113,6 @@ Namespace Forms.DIOT
                     DIOT_BAL.ValidadorFacturas(dtFacturasDiot)
                     _reportDataSet.Tables.Add(dtFacturasDiot)
                     _reportDataSet.Tables.Add(dt)
-                    _reportDataSet.Relations.Add(_ivaRelation)
                     ' Tables(0) is dtFacturasDiot because it is added before the payments table.
                     ' Swapping the two Add calls would send the payments to the grid instead.
                     Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "UPDATE",
@@ -414,9 +413,14 @@ Namespace Forms.DIOT
 
                                     'LOAD 
                                     Dim rptDocument = eBook.CLS_Report.LoadRPT(RPTPath, Parameters, CONFIG.SystemConnectionString)
-                                    With rptDocument
-                                        .ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, pdfFilePath)
-                                    End With
+                                    Try
+                                        With rptDocument
+                                            .ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, pdfFilePath)
+                                        End With
+                                    Finally
+                                        rptDocument.Close()
+                                        rptDocument.Dispose()
+                                    End Try
                                 End If
 
                             End If
