@@ -195,7 +195,7 @@ Partial Public Class DiotReportForm2
             Dim typedList As System.ComponentModel.ITypedList = TryCast(dataSource, System.ComponentModel.ITypedList)
 
             ' If the source is not an ITypedList, the table gets no columns, the relation below
-            ' fails, and the error goes only to the console.
+            ' fails, and the error is shown in a message box.
             If typedList IsNot Nothing Then
                 For Each pd As System.ComponentModel.PropertyDescriptor In typedList.GetItemProperties(Nothing)
                     table.Columns.Add(pd.Name, pd.PropertyType)
@@ -230,6 +230,7 @@ Partial Public Class DiotReportForm2
 
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+            MessageBox.Show(String.Format("FacturasPivotGridControl_CellDoubleClick: {0}", ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 #End Region
