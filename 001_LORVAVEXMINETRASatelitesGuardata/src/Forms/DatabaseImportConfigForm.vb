@@ -254,6 +254,10 @@ Public Class DatabaseImportConfigForm
     ''' values.
     ''' </summary>
     Private Sub TableNameComboBoxEdit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TableNameComboBoxEdit.SelectedIndexChanged
+        If TableNameComboBoxEdit.SelectedIndex < 0 OrElse DataBaseNameComboBoxEdit.SelectedIndex < 0 Then
+            Return
+        End If
+
         Me.Cursor = Cursors.WaitCursor
 
         Dim objSplash As New SplashScreenManager(Me, GetType(WaitForm1), True, True)
