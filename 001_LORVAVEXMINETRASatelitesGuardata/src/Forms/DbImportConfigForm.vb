@@ -162,13 +162,13 @@ Public Class DbImportConfigForm
                 End If
 
                 If String.IsNullOrWhiteSpace(UserNameTextEdit.Text) Then
-                    ServerTextEdit.Focus()
+                    UserNameTextEdit.Focus()
                     MessageBox.Show($"No se ha indicado el nombre del usuario.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
 
                 If String.IsNullOrWhiteSpace(PasswordTextEdit.Text) Then
-                    ServerTextEdit.Focus()
+                    PasswordTextEdit.Focus()
                     MessageBox.Show($"No se ha indicado la contraseña de acceso..", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
@@ -237,13 +237,13 @@ Public Class DbImportConfigForm
                 End If
 
                 If String.IsNullOrWhiteSpace(UserNameTextEdit.Text) Then
-                    ServerTextEdit.Focus()
+                    UserNameTextEdit.Focus()
                     MessageBox.Show($"No se ha indicado el nombre del usuario.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
 
                 If String.IsNullOrWhiteSpace(PasswordTextEdit.Text) Then
-                    ServerTextEdit.Focus()
+                    PasswordTextEdit.Focus()
                     MessageBox.Show($"No se ha indicado la contraseña de acceso..", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
@@ -300,6 +300,7 @@ Public Class DbImportConfigForm
     ''' Has no bEnableEvents guard, so it also runs when code changes the selected table.
     ''' </summary>
     Private Sub TableNameComboBoxEdit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TableNameComboBoxEdit.SelectedIndexChanged
+        If TableNameComboBoxEdit.SelectedIndex < 0 Then Exit Sub
         Cursor = Cursors.WaitCursor
         Dim SplashScreenManager1 As New SplashScreenManager(Me, GetType(LORVAVEX.MINETRA.WinForms.WaitForm1), True, True)
         Try
@@ -492,6 +493,7 @@ Public Class DbImportConfigForm
                 End If
 
                 lstData.Add(New EmpresaProjectConfig With {.RFC = RFCTextEdit.Text, .ProjectId = CInt(IdProjectLookUpEdit.Text)})
+                ProjectsGridControl.RefreshDataSource()
 
                 ' Collapses and clears the capture panel, and re-enables Add and Remove.
                 DisableControls()
@@ -544,7 +546,10 @@ Public Class DbImportConfigForm
         End If
 
         ' Cancelling keeps focus in the field until the text is valid or cleared.
-        If Not String.IsNullOrEmpty(msg) Then e.Cancel = True
+        If Not String.IsNullOrEmpty(msg) Then
+            e.Cancel = True
+            MessageBox.Show(msg, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
     End Sub
 
     Private Sub TableContentComboBoxEdit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TableContentComboBoxEdit.SelectedIndexChanged
@@ -716,13 +721,13 @@ Public Class DbImportConfigForm
             End If
 
             If String.IsNullOrWhiteSpace(UserNameTextEdit.Text) Then
-                ServerTextEdit.Focus()
+                UserNameTextEdit.Focus()
                 MessageBox.Show($"No se ha indicado el nombre del usuario.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return False
             End If
 
             If String.IsNullOrWhiteSpace(PasswordTextEdit.Text) Then
-                ServerTextEdit.Focus()
+                PasswordTextEdit.Focus()
                 MessageBox.Show($"No se ha indicado la contraseña de acceso..", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return False
             End If
