@@ -115,12 +115,16 @@ Public Class ProjectConfigForm
                 Dim crProjectInfo As New CoreFoundation.ChK_Net.EntityObjects.CLS_ProjectInfo
 
                 Dim SelectionByProjectId As New Hashtable
-                For i As Integer = 0 To Me.ProjectsGridView.RowCount - 1
-                    ' Every row is stored, checked or not, keyed by project Id, so the save
-                    ' records revoked permissions as well as granted ones. Row i of the view is
-                    ' read as item i of the list, which holds because sorting, grouping and
-                    ' filtering are turned off in the designer.
-                    SelectionByProjectId(Me.ProjectsGridControl.DataSource(i).Id) = Me.CheckMarkSelection.IsRowSelected(i)
+                Dim ProjectList As List(Of LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo) = Me.ProjectsGridControl.DataSource
+                For Each pProject In ProjectList
+                    ' Every project is stored, checked or not, keyed by project Id, so the save
+                    ' records revoked permissions as well as granted ones. Checked projects are
+                    ' taken from the selection itself, so rows hidden by the find panel count too.
+                    SelectionByProjectId(pProject.Id) = False
+                Next
+                For i As Integer = 0 To Me.CheckMarkSelection.SelectedCount - 1
+                    Dim pChecked As CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo = Me.CheckMarkSelection.GetSelectedRow(i)
+                    SelectionByProjectId(pChecked.Id) = True
                 Next
 
                 'Recuperación de los datos encapsulados en la interfase de usuario
