@@ -118,7 +118,7 @@ Public Class GeneralSettingsForm
                 End If
             End If
         Catch ex As Exception
-
+            Throw
         Finally
             XtraProgressControl1.Visible = False
             If SplashScreenManager1.IsSplashFormVisible Then Me.SplashScreenManager1.CloseWaitForm()
@@ -130,7 +130,7 @@ Public Class GeneralSettingsForm
     ''' </summary>
     Private Sub ImportErrorPathButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportErrorPathButtonEdit.ButtonClick, ImportXmlPathButtonEdit.ButtonClick, ImportProcesedPathButtonEdit.ButtonClick
         Dim cButton As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
-        cButton.Text = Me.GetPath
+        cButton.Text = If(Me.GetPath, cButton.Text)
     End Sub
 
     ''' <summary>
@@ -156,12 +156,12 @@ Public Class GeneralSettingsForm
 
     Private Sub ImportXMLRecibidasTextEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibidasTextEdit.ButtonClick
         Dim cButton As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
-        cButton.Text = Me.GetPath
+        cButton.Text = If(Me.GetPath, cButton.Text)
     End Sub
 
     Private Sub ImportXMLRecibosTextEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibosTextEdit.ButtonClick
         Dim cButton As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
-        cButton.Text = Me.GetPath
+        cButton.Text = If(Me.GetPath, cButton.Text)
     End Sub
 
     Private Sub ExportCustomNameButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ExportCustomNameButtonEdit.ButtonClick
@@ -284,9 +284,9 @@ Public Class GeneralSettingsForm
 
     Private Function GetPath() As String
         Try
-            FolderBrowserDialog1.ShowDialog()
-            ' The dialog result is not checked, so Cancel returns whatever SelectedPath already
-            ' holds. An empty path returns Nothing and clears the field.
+            If FolderBrowserDialog1.ShowDialog() <> DialogResult.OK Then Return Nothing
+            ' Cancel or an empty path returns Nothing, and the callers then keep the field's
+            ' existing text.
             If Not String.IsNullOrEmpty(Me.FolderBrowserDialog1.SelectedPath) Then Return FolderBrowserDialog1.SelectedPath
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
