@@ -254,19 +254,21 @@ Namespace Forms
                                         ' until that program closes, and only then is the file
                                         ' removed.
                                         PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(sFileName, oCLS_FileAttachInfo.FileData)
-                                        Dim pro As New Process
-                                        ' With Process defaults on .NET Framework the file is
-                                        ' shell-executed, so the system's PDF handler opens it.
-                                        pro.StartInfo.FileName = sFileName
-                                        pro.Start()
-                                        pro.WaitForExit()
-                                        ' A failure to delete the temp copy is ignored, so viewing
-                                        ' still counts as finished.
-                                        Try
-                                            IO.File.Delete(sFileName)
-                                        Catch ex As Exception
+                                        Using pro As New Process
+                                            ' With Process defaults on .NET Framework the file is
+                                            ' shell-executed, so the system's PDF handler opens it.
+                                            pro.StartInfo.FileName = sFileName
+                                            If pro.Start() Then
+                                                pro.WaitForExit()
+                                                ' A failure to delete the temp copy is ignored, so viewing
+                                                ' still counts as finished.
+                                                Try
+                                                    IO.File.Delete(sFileName)
+                                                Catch ex As Exception
 
-                                        End Try
+                                                End Try
+                                            End If
+                                        End Using
                                     End If
                                 End If
                             Else
@@ -362,8 +364,7 @@ Namespace Forms
 
                             ' A QR code is inserted before the report runs and deleted right after
                             ' it. It is built only for the first selected record, even when
-                            ' several are printed. If the report throws, the delete is skipped and
-                            ' the QR row remains.
+                            ' several are printed. The delete also runs if the report throws.
                             Dim bal = New CLS_QRCodeBAL()
                             Dim oCLS_gComprobanteBALs = New BusinessLayer.CLS_gComprobanteBAL()
                             Dim oCLS_gComprobanteInfos As CLS_gComprobanteInfo = oCLS_gComprobanteBALs.GetEntityObject(oCLS_gMaestraInfo.ID)
@@ -375,17 +376,20 @@ Namespace Forms
                                 bal.BuildAndInsertQRCode(98, oCLS_gMaestraInfo.ID, oCLS_gMaestraInfo.Total, oCLS_gMaestraInfo.TipoDeCambio, oCLS_gMaestraInfo.VersionCFDI, oCLS_gComprobanteInfos.SelloCFD, oCLS_gMaestraInfo.RFCReceptor, oCLS_gMaestraInfo.uuid, 2)
                             End If
 
-                            Dim oCLS_report As New WinForms.eBook.CLS_Report
-                            If oCLS_FileAttachInfo IsNot Nothing Then
-                                If oCLS_FileAttachInfo.Id > 0 Then
-                                    oCLS_report.PerformReport(oCLS_ReportInfo.Id, oFilters, 0, oCLS_FileAttachInfo.Id)
+                            Try
+                                Dim oCLS_report As New WinForms.eBook.CLS_Report
+                                If oCLS_FileAttachInfo IsNot Nothing Then
+                                    If oCLS_FileAttachInfo.Id > 0 Then
+                                        oCLS_report.PerformReport(oCLS_ReportInfo.Id, oFilters, 0, oCLS_FileAttachInfo.Id)
+                                    Else
+                                        oCLS_report.PerformReport(oCLS_ReportInfo.Id, oFilters, 0)
+                                    End If
                                 Else
                                     oCLS_report.PerformReport(oCLS_ReportInfo.Id, oFilters, 0)
                                 End If
-                            Else
-                                oCLS_report.PerformReport(oCLS_ReportInfo.Id, oFilters, 0)
-                            End If
-                            bal.DeleteQRCode(98, oCLS_gMaestraInfo.ID)
+                            Finally
+                                bal.DeleteQRCode(98, oCLS_gMaestraInfo.ID)
+                            End Try
                         End If
                     End If
                 Catch ex As Exception
