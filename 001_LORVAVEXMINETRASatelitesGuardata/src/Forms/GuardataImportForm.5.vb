@@ -47,11 +47,9 @@ Partial Public Class GuardataImportForm
                 If TempGridCheckMarksSelection IsNot Nothing Then
                     ' Needs at least one checked row. When every row is checked, nothing happens.
                     If TempGridCheckMarksSelection.SelectedCount > 0 AndAlso Not TempGridCheckMarksSelection.IsSelectedAll Then
-                        ' The dialog result is not read; only an empty SelectedPath stops the
+                        ' A cancelled dialog or an empty SelectedPath stops the
                         ' download.
-                        FolderBrowserDialog1.ShowDialog()
-
-                        Dim _path As String = FolderBrowserDialog1.SelectedPath
+                        Dim _path As String = If(FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK, FolderBrowserDialog1.SelectedPath, String.Empty)
 
                         If Not String.IsNullOrEmpty(_path) Then
                             For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
@@ -466,7 +464,6 @@ Partial Public Class GuardataImportForm
 
                                         info.Cancelado = Not String.IsNullOrEmpty(Response)
                                         info.IsValid = False
-                                        info.Cancelado = True
                                         info.Informacion = "Cancelado"
                                         ' Saved before logging, so the log entry follows a stored
                                         ' state change.
