@@ -338,8 +338,7 @@ Partial Public Class GuardataImportForm2
 
     Private Sub ImportXmlPathButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportProcesedPathButtonEdit.ButtonClick, ImportXmlPathButtonEdit.ButtonClick, ImportErrorPathButtonEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-            If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 ' One handler serves three editors; the sender decides which one receives the
                 ' path.
                 Dim TheSender As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
