@@ -257,6 +257,7 @@ Partial Public Class GuardataImportForm2
                 End If
             Next
         Catch ex As Exception
+            Throw
         End Try
         ' Import runs once per matching company: with the default connection when neither tax ID
         ' matches, and twice (issuer's database, then receiver's) when both match registered
@@ -264,17 +265,20 @@ Partial Public Class GuardataImportForm2
         If RFCConexion = "" AndAlso ReceptorConexion = "" Then
             Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
         End If
-        If RFCConexion <> "" Then
-            CONFIG.SystemConnectionString = RFCConexion
-            Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
-        End If
-        If ReceptorConexion <> "" Then
-            CONFIG.SystemConnectionString = ReceptorConexion
-            Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
-        End If
-        ' CONFIG.SystemConnectionString is shared state; the original value saved at the start is
-        ' put back after the per-company imports.
-        CONFIG.SystemConnectionString = ConnString
+        Try
+            If RFCConexion <> "" Then
+                CONFIG.SystemConnectionString = RFCConexion
+                Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
+            End If
+            If ReceptorConexion <> "" Then
+                CONFIG.SystemConnectionString = ReceptorConexion
+                Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
+            End If
+        Finally
+            ' CONFIG.SystemConnectionString is shared state; the original value saved at the start is
+            ' put back after the per-company imports, even when one of them fails.
+            CONFIG.SystemConnectionString = ConnString
+        End Try
     End Sub
 
 #End Region
