@@ -50,13 +50,13 @@ Namespace Forms
             Dim TempUUID As String
 
             gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
-            TempUUID = gMaestraInfo.uuid
             Dim Comprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante
             Comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CType(Row("FullFileName"), String))
 
             If gMaestraInfo Is Nothing Then
                 Throw New Exception("No he podido crear el objeto gMaestraInfo")
             End If
+            TempUUID = gMaestraInfo.uuid
 
             ' This discount is replaced later by the receipt's total deductions when payroll
             ' receipts are present.
@@ -217,6 +217,7 @@ Namespace Forms
                     If PagosList IsNot Nothing Then
                         Dim tempGMaestraID As Integer = 0
                         Dim _i As Integer = 0
+                        Dim tempInvoiceDate As Date
                         Dim pagoUUID As String = gMaestraInfo.uuid
 
                         For Each oPagoItem As CLS_Pago In PagosList
@@ -234,6 +235,7 @@ Namespace Forms
                             Dim tempgComprobanteInfoLocal As CLS_gComprobanteInfo = CLS_IoXMLBAL.CreategComprobanteObject(Row, tempGMaestraID, "3.3", "")
                             If _i > 0 Then tempgComprobanteInfoLocal.UUID = String.Format("{0}-{1}", pagoUUID, _i.ToString)
                             GComprobanteBAL.Save(tempgComprobanteInfoLocal)
+                            tempInvoiceDate = tempgComprobanteInfoLocal.InvoiceDate
 
                             ' Each child is inserted after its parent so it can take the parent's
                             ' new ID. Payment links to the master record, documents and taxes link
@@ -274,6 +276,9 @@ Namespace Forms
                         Row("IdgMaestra") = tempGMaestraID
 
                         BitacoraInfo.Message = CType(Row("ResultMessage"), String)
+                        If tempGMaestraID > 0 Then
+                            Call CLS_IoXMLBAL.Movexml(CType(Row("FullFileName"), String), ProcessedPath, tempInvoiceDate.ToString("_yyyyMM"))
+                        End If
                     End If
                 Else
                     Dim LugarExpedicion As String
@@ -442,8 +447,8 @@ Namespace Forms
             Dim GMaestraBAL As New CLS_gMaestraBAL
             Dim gMaestraInfo As CLS_gMaestraInfo
             gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(Row)
-            gMaestraInfo.ID = CInt(Row("IdgMaestra"))
             If gMaestraInfo IsNot Nothing Then
+                gMaestraInfo.ID = CInt(Row("IdgMaestra"))
 
                 'Si el comprobante es cancelado o Errores XML
                 Dim myValido As Boolean = True 'Asumimos que es válido.
