@@ -55,7 +55,7 @@ Public Class GuardataImportForm3
                     Exit Sub
                 End If
 
-                If nMonth < 0 Then
+                If nMonth < 1 Then
                     MessageBox.Show("Debe seleccionar un mes.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     bEnableEvents = True
                     Exit Sub
