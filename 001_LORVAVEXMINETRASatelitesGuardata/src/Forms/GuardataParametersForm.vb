@@ -55,7 +55,7 @@ Public Class GuardataParametersForm
     End Sub
 
     ''' <summary>
-    ''' The extension picks the format. Only the exact lowercase .xls, .xlsx and .pdf write
+    ''' The extension picks the format. Only .xls, .xlsx and .pdf, in any letter case, write
     ''' anything, and any other extension leaves the file untouched.
     ''' </summary>
     Private Sub ExportToExceltoPdf(FileName As String, ByVal DataView As GridView, ByVal GridC As GridControl, ByVal AutoSize As Boolean)
@@ -73,7 +73,7 @@ Public Class GuardataParametersForm
         Dim options As DevExpress.XtraPrinting.XlsxExportOptions =
             New DevExpress.XtraPrinting.XlsxExportOptions(DevExpress.XtraPrinting.TextExportMode.[Text])
         options.ExportMode = DevExpress.XtraPrinting.XlsxExportMode.SingleFile
-        Select Case type
+        Select Case type.ToLowerInvariant()
             Case ".xls"
                 GridC.ExportToXls(FileName)
             Case ".xlsx"
