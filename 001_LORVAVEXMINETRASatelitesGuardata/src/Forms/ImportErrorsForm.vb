@@ -41,9 +41,12 @@ Public Class ImportErrorsForm
                     Dim msgArray As String() = dr("Mensaje").ToString.Split("|"c)
                     If msgArray.Length >= 5 Then
                         newDr("RFC") = msgArray(0)
-                        ' The string is converted to the Date column here, so a value that does
-                        ' not parse throws and the catch empties the whole list.
-                        newDr("Fecha") = msgArray(1)
+                        ' The string is converted to the Date column here, and a value that does
+                        ' not parse leaves Fecha empty.
+                        Dim fecha As Date
+                        If Date.TryParse(msgArray(1), fecha) Then
+                            newDr("Fecha") = fecha
+                        End If
                         newDr("Origen") = msgArray(2)
                         newDr("Tipo") = msgArray(3)
                         newDr("Mensaje") = msgArray(4)
