@@ -59,6 +59,7 @@ Public Class ImportInvoicesForm
                 End If
                 Me.Close()
                 Me.Dispose()
+                Exit Sub
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -476,9 +477,11 @@ Public Class ImportInvoicesForm
                 End If
                 SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1} Arhivos", RowIndex, xFiles.Count))
                 Dim BitacoraInfo As CLS_BitacoraInfo = Nothing
+                Dim FirstNewRow As Integer = TryCast(ValidatedFilesGridControl.DataSource, DataTable).Rows.Count
                 Dim dtRows As DataTable = ImportDocument(generalConfigInfo, xFile.FullName, ProcessedPath, ErrorPath, BitacoraInfo)
                 Dim RowsIndex As Integer = 0
-                For Each Row As DataRow In dtRows.Rows
+                For RowPos As Integer = FirstNewRow To dtRows.Rows.Count - 1
+                    Dim Row As DataRow = dtRows.Rows(RowPos)
                     SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1} Comprobantes", RowsIndex, dtRows.Rows.Count))
                     ImportComprobante(Row, RowIndex, BitacoraInfo, ProcessedPath, ErrorPath)
                     RowsIndex = RowsIndex + 1
@@ -655,7 +658,7 @@ Public Class ImportInvoicesForm
             BitacoraInfo.Message = Row("ResultMessage")
         Finally
             System.Windows.Forms.Application.DoEvents()
-            ValidateFiles1GridView.FocusedRowHandle = Counter - 2
+            ValidateFiles1GridView.FocusedRowHandle = Counter - 1
             ' Saved in Finally so that every row gets a log entry, whether it was imported,
             ' rejected or failed.
             BitacoraBal.Save(BitacoraInfo)
@@ -712,7 +715,7 @@ Public Class ImportInvoicesForm
             dRow("Mes") = sMes
             dRow("Moneda") = .Moneda
             dRow("TipoCambio") = .TipoDeCambio
-            dRow("Sucursal") = ""
+            dRow("Sucursal") = If(IsDBNull(DT.Columns("Sucursal").DefaultValue), "", DT.Columns("Sucursal").DefaultValue)
             dRow("Version") = .Version
             dRow("FormaDePago") = .FormaDePago
             dRow("MetodoDePago") = .MetodoDePago
@@ -867,8 +870,8 @@ Public Class ImportInvoicesForm
         sErrorPath = Path.Combine(ErrorPath, FileName)
         ' File.Move throws when the target exists, so an earlier copy in the error folder is
         ' deleted first.
-        If System.IO.File.Exists(sErrorPath) Then System.IO.File.Delete(sErrorPath)
         If File.Exists(sProcessedPath) Then
+            If System.IO.File.Exists(sErrorPath) Then System.IO.File.Delete(sErrorPath)
             File.Move(sProcessedPath, sErrorPath)
         End If
     End Sub
