@@ -76,6 +76,7 @@ Public Class InvoiceImportForm
 
                 Me.Close()
                 Me.Dispose()
+                Return
 
             End If
         Catch ex As Exception
@@ -231,22 +232,33 @@ Public Class InvoiceImportForm
         ' Scans each configured folder once. A folder equal to one scanned before is skipped so
         ' its files are not imported twice. The grid is not reset, so results of all folders
         ' accumulate.
-        If Not String.IsNullOrEmpty(ImportXmlPathButtonEdit.Text) Then
-            If IO.Directory.Exists(ImportXmlPathButtonEdit.Text) Then
-                GetDirectoryFiles(ImportXmlPathButtonEdit.Text, True)
-            End If
-        End If
+        If bEnableEvents Then
+            bEnableEvents = False
+            Me.Cursor = Cursors.WaitCursor
+            Try
+                If Not String.IsNullOrEmpty(ImportXmlPathButtonEdit.Text) Then
+                    If IO.Directory.Exists(ImportXmlPathButtonEdit.Text) Then
+                        GetDirectoryFiles(ImportXmlPathButtonEdit.Text, True)
+                    End If
+                End If
 
-        If Not String.IsNullOrEmpty(ImportXMLRecibidasEdit.Text) AndAlso ImportXMLRecibidasEdit.Text <> ImportXmlPathButtonEdit.Text Then
-            If IO.Directory.Exists(ImportXMLRecibidasEdit.Text) Then
-                GetDirectoryFiles(ImportXMLRecibidasEdit.Text, True)
-            End If
-        End If
+                If Not String.IsNullOrEmpty(ImportXMLRecibidasEdit.Text) AndAlso ImportXMLRecibidasEdit.Text <> ImportXmlPathButtonEdit.Text Then
+                    If IO.Directory.Exists(ImportXMLRecibidasEdit.Text) Then
+                        GetDirectoryFiles(ImportXMLRecibidasEdit.Text, True)
+                    End If
+                End If
 
-        If Not String.IsNullOrEmpty(ImportXMLRecibosEdit.Text) AndAlso ImportXMLRecibosEdit.Text <> ImportXmlPathButtonEdit.Text AndAlso ImportXMLRecibosEdit.Text <> ImportXMLRecibidasEdit.Text Then
-            If IO.Directory.Exists(ImportXMLRecibosEdit.Text) Then
-                GetDirectoryFiles(ImportXMLRecibosEdit.Text, True)
-            End If
+                If Not String.IsNullOrEmpty(ImportXMLRecibosEdit.Text) AndAlso ImportXMLRecibosEdit.Text <> ImportXmlPathButtonEdit.Text AndAlso ImportXMLRecibosEdit.Text <> ImportXMLRecibidasEdit.Text Then
+                    If IO.Directory.Exists(ImportXMLRecibosEdit.Text) Then
+                        GetDirectoryFiles(ImportXMLRecibosEdit.Text, True)
+                    End If
+                End If
+            Catch ex As Exception
+                MessageBox.Show(ex.Message & vbNewLine & ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Finally
+                bEnableEvents = True
+                Me.Cursor = Cursors.Default
+            End Try
         End If
     End Sub
 
@@ -558,10 +570,12 @@ Public Class InvoiceImportForm
                 SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1} Arhivos", Counter, fileList.Count))
 
                 Dim BitacoraInfo As CLS_BitacoraInfo = Nothing
+                Dim FirstRow As Integer = TryCast(ValidatedFilesGridControl.DataSource, DataTable).Rows.Count
                 Dim dt As DataTable = ImportDocument(GeneralConfigInfo, info.FullName, ProcessedPath, ErrorPath, BitacoraInfo)
                 Dim internalCoutner As Integer = 0
-                For Each row As DataRow In dt.Rows
-                    SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1} Comprobantes", internalCoutner, dt.Rows.Count))
+                For RowIndex As Integer = FirstRow To dt.Rows.Count - 1
+                    Dim row As DataRow = dt.Rows(RowIndex)
+                    SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1} Comprobantes", internalCoutner, dt.Rows.Count - FirstRow))
 
                     ImportComprobante(row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
                     internalCoutner += 1
@@ -693,7 +707,7 @@ Public Class InvoiceImportForm
                         .FormaDePago = CStr(Row("FormaDePago"))
                         ' IdgMaestra takes the existing master's ID when one was found, otherwise
                         ' the ID returned by Save.
-                        .IdgMaestra = CInt(IIf(IdGmaestra > 0, IdGmaestra, MaestraBAL.Save(Maestra, CStr(Row("FullFileName")), Nothing)))
+                        .IdgMaestra = CInt(If(IdGmaestra > 0, IdGmaestra, MaestraBAL.Save(Maestra, CStr(Row("FullFileName")), Nothing)))
                         .NoCertificadoSAT = ""
                         .ReceptorCalle = ""
                         .ReceptorCodigoPostal = ""
@@ -771,7 +785,7 @@ Public Class InvoiceImportForm
             BitacoraInfo.Message = CStr(Row("ResultMessage"))
         Finally
             Application.DoEvents()
-            ValidateFiles1GridView.FocusedRowHandle = Counter - 2
+            ValidateFiles1GridView.FocusedRowHandle = Counter - 1
             ' The log entry is saved for every outcome, including failures.
             BitacoraBal.Save(BitacoraInfo)
         End Try
@@ -829,7 +843,9 @@ Public Class InvoiceImportForm
             dr("Mes") = mes
             dr("Moneda") = .Moneda
             dr("TipoCambio") = .TipoDeCambio
-            dr("Sucursal") = ""
+            If IsDBNull(dr("Sucursal")) Then
+                dr("Sucursal") = ""
+            End If
             dr("Version") = .Version
             dr("FormaDePago") = .FormaDePago
             dr("MetodoDePago") = .MetodoDePago
