@@ -39,8 +39,8 @@ Namespace Forms
                 If xmlDataSet.Tables IsNot Nothing And xmlDataSet.Tables(0).Rows.Count > 0 Then
                     DiasSpinEdit.EditValue = Integer.Parse(xmlDataSet.Tables(0).Rows(0)("Dias"))
                     HoraTimeEdit.EditValue = DateTime.Parse(xmlDataSet.Tables(0).Rows(0)("Hora"))
-                    StartDateDateEdit.EditValue = DateTime.Parse(xmlDataSet.Tables(0).Rows(0)("FechaInicio"))
-                    EndDateDateEdit.EditValue = DateTime.Parse(xmlDataSet.Tables(0).Rows(0)("FechaFin"))
+                    If Not String.IsNullOrEmpty(Convert.ToString(xmlDataSet.Tables(0).Rows(0)("FechaInicio"))) Then StartDateDateEdit.EditValue = DateTime.Parse(xmlDataSet.Tables(0).Rows(0)("FechaInicio"))
+                    If Not String.IsNullOrEmpty(Convert.ToString(xmlDataSet.Tables(0).Rows(0)("FechaFin"))) Then EndDateDateEdit.EditValue = DateTime.Parse(xmlDataSet.Tables(0).Rows(0)("FechaFin"))
                     AutomaticoCheckEdit.EditValue = Boolean.Parse(xmlDataSet.Tables(0).Rows(0)("Automatico"))
                 End If
             Else
@@ -68,8 +68,8 @@ Namespace Forms
                             writer.WriteElementString("Dias", Math.Abs(DiasSpinEdit.EditValue))
                             writer.WriteElementString("Hora", DateTime.Parse(HoraTimeEdit.EditValue).ToLongTimeString())
                             writer.WriteElementString("Automatico", AutomaticoCheckEdit.EditValue)
-                            writer.WriteElementString("FechaInicio", IIf(Not String.IsNullOrEmpty(StartDateDateEdit.Text), DateTime.Parse(StartDateDateEdit.EditValue).ToShortDateString(), String.Empty))
-                            writer.WriteElementString("FechaFin", IIf(Not String.IsNullOrEmpty(EndDateDateEdit.Text), DateTime.Parse(EndDateDateEdit.EditValue).ToShortDateString(), String.Empty))
+                            writer.WriteElementString("FechaInicio", If(Not String.IsNullOrEmpty(StartDateDateEdit.Text), DateTime.Parse(StartDateDateEdit.EditValue).ToShortDateString(), String.Empty))
+                            writer.WriteElementString("FechaFin", If(Not String.IsNullOrEmpty(EndDateDateEdit.Text), DateTime.Parse(EndDateDateEdit.EditValue).ToShortDateString(), String.Empty))
                             writer.WriteEndElement()
                             writer.WriteEndDocument()
                         End Using
@@ -127,6 +127,7 @@ Namespace Forms
         End Function
 
         Private Sub ConexionSimpleButton_Click(sender As Object, e As EventArgs) Handles ConexionSimpleButton.Click
+            Dim factory As ChannelFactory(Of SI_ListaXML_OBChannel) = Nothing
             Try
                 MessageSplashScreenManager.ShowWaitForm()
                 MessageSplashScreenManager.SetWaitFormCaption("Verificando conexión")
@@ -155,7 +156,7 @@ Namespace Forms
 
                 Dim endpointAddr As New EndpointAddress(gConfiguracionWSInfo.URL)
 
-                Dim factory As New ChannelFactory(Of SI_ListaXML_OBChannel)(myBasicHttpBinding, endpointAddr)
+                factory = New ChannelFactory(Of SI_ListaXML_OBChannel)(myBasicHttpBinding, endpointAddr)
                 factory.Credentials.UserName.UserName = gConfiguracionWSInfo.UserName
                 factory.Credentials.UserName.Password = gConfiguracionWSInfo.Password
                 Dim proxy As SI_ListaXML_OBChannel = factory.CreateChannel
@@ -174,6 +175,7 @@ Namespace Forms
                     tipoDocumentosDataset = New CLS_BookDataset("gTipoDocumentos", "NUM_DOC > 0")
                 End If
 
+                If tipoDocumentosDataset Is Nothing Then Throw New Exception("No existe el libro gTipoDocumentos")
                 For Each tipoDocumentosDataRow As DataRow In tipoDocumentosDataset.HeaderTable.Rows
                     Try
                         If Not tipoDocumentosDataRow("TypeDocument").Equals("ALL") Then
@@ -196,15 +198,18 @@ Namespace Forms
                         MessageBox.Show($"ERROR: {ex.Message}")
                     End Try
                 Next
+                factory.Close()
 
             Catch ex As Exception
                 MessageBox.Show($"ConnectSimpleButton_Click: {ex.Message}")
             Finally
+                If factory IsNot Nothing Then factory.Abort()
                 MessageSplashScreenManager.CloseWaitForm()
             End Try
         End Sub
 
         Private Sub WindowConSimpleButton_Click(sender As Object, e As EventArgs) Handles WindowConSimpleButton.Click
+            Dim myChannel As SI_ListaXML_OBClient = Nothing
             Try
                 MessageSplashScreenManager.ShowWaitForm()
                 MessageSplashScreenManager.SetWaitFormCaption("Verificando conexión")
@@ -232,7 +237,7 @@ Namespace Forms
                 myBasicHttpBinding.ReaderQuotas.MaxNameTableCharCount = maxSize
 
                 Dim endpointAddr As New EndpointAddress(gConfiguracionWSInfo.URL)
-                Dim myChannel As New SI_ListaXML_OBClient(myBasicHttpBinding, endpointAddr)
+                myChannel = New SI_ListaXML_OBClient(myBasicHttpBinding, endpointAddr)
                 myChannel.ClientCredentials.UserName.UserName = gConfiguracionWSInfo.UserName
                 myChannel.ClientCredentials.UserName.Password = gConfiguracionWSInfo.Password
                 myChannel.Open()
@@ -250,6 +255,7 @@ Namespace Forms
                     tipoDocumentosDataset = New CLS_BookDataset("gTipoDocumentos", "NUM_DOC > 0")
                 End If
 
+                If tipoDocumentosDataset Is Nothing Then Throw New Exception("No existe el libro gTipoDocumentos")
                 For Each tipoDocumentosDataRow As DataRow In tipoDocumentosDataset.HeaderTable.Rows
                     Try
                         If Not tipoDocumentosDataRow("TypeDocument").Equals("ALL") Then
@@ -266,9 +272,11 @@ Namespace Forms
                         MessageBox.Show($"ERROR: {ex.Message}")
                     End Try
                 Next
+                myChannel.Close()
             Catch ex As Exception
                 MessageBox.Show($"ConnectSimpleButton_Click: {ex.Message}")
             Finally
+                If myChannel IsNot Nothing Then myChannel.Abort()
                 MessageSplashScreenManager.CloseWaitForm()
             End Try
         End Sub
