@@ -251,8 +251,9 @@ Public Class MultiCompanyConfigForm
             ' The stored configuration is always cleared first and then rebuilt from the grid
             ' list, so the list must hold every link, not only new ones. The delete has already
             ' run if a save in the loop throws.
+            If ProjectsConfig Is Nothing Then Throw New ArgumentNullException(NameOf(ProjectsConfig))
             ConfigMultiempresaBAL.Delete()
-            If Not ProjectsConfig Is Nothing And ProjectsConfig.Count > 0 Then
+            If Not ProjectsConfig Is Nothing AndAlso ProjectsConfig.Count > 0 Then
                 For Each itm In ProjectsConfig
                     ConfigMultiempresaBAL.Save(itm)
                 Next
