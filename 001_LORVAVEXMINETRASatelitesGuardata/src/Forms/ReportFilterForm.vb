@@ -65,7 +65,7 @@ Public Class ReportFilterForm
         colParam.Add(_Origen)
         Dim _SelloOrNo As String = ""
         ' Any value other than "N" or "S", including an empty field, falls back to "N".
-        If TextEditMostrar.EditValue = "N" Or TextEditMostrar.EditValue = "S" Then
+        If Convert.ToString(TextEditMostrar.EditValue).ToUpper = "N" Or Convert.ToString(TextEditMostrar.EditValue).ToUpper = "S" Then
             _SelloOrNo = TextEditMostrar.EditValue.ToString.ToUpper
         Else
             _SelloOrNo = "N"
@@ -82,6 +82,7 @@ Public Class ReportFilterForm
             _reporte._Fecha_fin = CType(Me.DateEdit2.EditValue, Date)
             _reporte._Origen = _Origen
             _reporte.ShowDialog()
+            _reporte.Dispose()
             _reporte = Nothing
         Else
             Dim oblReport As New BusinessLayer.CLS_ReportBAL
