@@ -141,7 +141,7 @@ Public Class TestFenreVik
                 Dim dbConf As Ent.CLS_Conf_Import_SPInfo
                 For Each dbConf In m_List_dbConf
                     Me.Cursor = Cursors.WaitCursor
-                    SplashScreenManager1.ShowWaitForm()
+                    If Not SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.ShowWaitForm()
                     SplashScreenManager1.SetWaitFormCaption("Espere por favor")
                     SplashScreenManager1.SetWaitFormDescription("Obteniendo datos de servidor Oracle...")
 
