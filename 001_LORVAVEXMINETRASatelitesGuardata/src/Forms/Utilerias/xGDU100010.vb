@@ -56,6 +56,9 @@ Public Class xGDU100010
                 RibbonControl.Enabled = False
                 LayoutControl1.Enabled = False
                 TimerTextEdit.Text = String.Empty
+                SecondCounter = 0
+                MinuteCounter = 0
+                HourCounter = 0
                 ProgressTimer.Start()
                 ' This is Nothing when the grid holds no DataTable. It is passed on as it is.
                 Dim _TblDetalle As DataTable = TryCast(ProductsGridControl.DataSource, DataTable)
@@ -153,7 +156,7 @@ Public Class xGDU100010
             If Callback.CancellationPending Then
                 Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "CANCELLED"})
             Else
-                Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .StrValue = $"ProcessData: {ex.Message}"})
+                Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .StrValue = $"ProcessData: {ex.Message}", .MssgDet = $"ProcessData: {ex.Message}"})
             End If
         Finally
             Callback.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "HIDELOADING"})
@@ -238,7 +241,7 @@ Public Class xGDU100010
     End Sub
 
     ''' <summary>
-    ''' These counters keep their values for as long as the form is alive.
+    ''' These counters are set back to zero each time Process is started.
     ''' </summary>
     Dim SecondCounter As Integer = 0
     Dim MinuteCounter As Integer = 0
