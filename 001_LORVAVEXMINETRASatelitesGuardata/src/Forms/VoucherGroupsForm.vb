@@ -137,18 +137,21 @@ Public Class VoucherGroupsForm
                             'Reporte 
                             Dim _Process As New System.Diagnostics.Process
                             _Process.StartInfo.FileName = sFileName
-                            _Process.Start()
                             ' WaitForExit blocks the form until the program opened for the PDF
-                            ' exits, so the temporary file is deleted only after viewing.
-                            _Process.WaitForExit()
-                            'Borramos el archivo PDF
-                            Try
-                                ' A failed delete is ignored so it does not turn a shown PDF into
-                                ' an error message.
-                                System.IO.File.Delete(sFileName)
-                            Catch ex As Exception
+                            ' exits, so the temporary file is deleted only after viewing. When an
+                            ' already running viewer opens the file, no process starts and the
+                            ' file is left for that viewer.
+                            If _Process.Start() Then
+                                _Process.WaitForExit()
+                                'Borramos el archivo PDF
+                                Try
+                                    ' A failed delete is ignored so it does not turn a shown PDF into
+                                    ' an error message.
+                                    System.IO.File.Delete(sFileName)
+                                Catch ex As Exception
 
-                            End Try
+                                End Try
+                            End If
 
                         End If
 
