@@ -17,16 +17,15 @@ Partial Public Class frmProgressBar
     Delegate Sub SetTextCallback(ByVal t As String)
     ''' <summary>
     ''' Runs on its own thread and loops forever, once a second. It stops only when Importar aborts
-    ''' it after a successful import.
+    ''' it as the import ends.
     ''' </summary>
     Private Sub ThreadTask()
         Dim random As New Random()
         While (True)
-            ' FinishImport is set by Importar on success. The bar is filled once, and the flag is
-            ' cleared so later passes step again from there.
+            ' FinishImport is set by Importar on success. The bar is filled, and the flag stays
+            ' set so later passes keep it full.
             If FinishImport Then
                 setPgbActValueOrg(100)
-                FinishImport = False
             Else
                 If pgbActualiza.Maximum > 0 Then
                     ' A sweep takes about 50 seconds. With Maximum 100 the step is 2, and a value
@@ -62,8 +61,8 @@ Partial Public Class frmProgressBar
         End While
     End Sub
     ''' <summary>
-    ''' Runs on trdProcess. If the copy returns False, nothing is reported, and the bar and messages
-    ''' keep going.
+    ''' Runs on trdProcess. If the copy returns False, nothing is reported, the bar stops and the
+    ''' messages keep going.
     ''' </summary>
     Private Sub Importar()
         Dim oDataLayer = New Core.BusinessLayer.CLS_gConf_ImportVirtualBAL
@@ -99,6 +98,9 @@ Partial Public Class frmProgressBar
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Finally
+                If Not trdProgress Is Nothing AndAlso trdProgress.IsAlive Then
+                    trdProgress.Abort()
+                End If
                 bEnableEvents = True
                 SetProgramMessage("")
             End Try
