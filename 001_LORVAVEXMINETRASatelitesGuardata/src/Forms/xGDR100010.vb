@@ -64,6 +64,8 @@ Public Class xGDR100010
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
+            dlg.Dispose()
         End Try
     End Sub
     Private Sub BackBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BackBarButtonItem.ItemClick
@@ -122,7 +124,12 @@ Public Class xGDR100010
             SetProgramMessage("Estableciendo el origen de datos...")
             rptDocument.SetDataSource(dsDatos)
             SetProgramMessage("Estableciendo el reporte a la pantalla...")
+            Dim previousDocument As ReportDocument = TryCast(cr.ReportSource, ReportDocument)
             cr.ReportSource = rptDocument
+            If previousDocument IsNot Nothing AndAlso previousDocument IsNot rptDocument Then
+                previousDocument.Close()
+                previousDocument.Dispose()
+            End If
             ' The viewer toolbar is hidden, so export and paging happen only through the ribbon.
             cr.DisplayToolbar = False
         Catch ex As Exception
