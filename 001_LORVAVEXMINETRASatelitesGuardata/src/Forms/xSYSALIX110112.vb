@@ -51,6 +51,7 @@ Public Class xSYSALIX110112
                 End If
                 Me.Close()
                 Me.Dispose()
+                Exit Sub
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -475,11 +476,11 @@ Public Class xSYSALIX110112
                                     ' Fail messages are cut to 500 characters, ending with "...".
                                     .Mensaje = PROCNASA.Funciones.StringLimit(ex.Message, 500, "...")
                                 End With
-                                importFail.Save(importFailInfo)
                                 ' A rejected row also gets its failure message written back, as
                                 ' well as being logged in the fail table, so both paths report a
                                 ' status to the source.
                                 ActualizarEstatusImportacionCliente(importFailInfo.UUID, importFailInfo.Mensaje)
+                                importFail.Save(importFailInfo)
                             Catch ex1 As Exception
                                 If DestRow IsNot Nothing Then
                                     DestRow("ResultMessage") = String.Format("{0}; {1}", DestRow("ResultMessage"), ex1.Message)
@@ -627,7 +628,7 @@ Public Class xSYSALIX110112
             ' collected.
             DestRow("IsValid") = 1
             DestRow("Xml") = String.Empty
-            DestRow("Sucursal") = 0
+            If IsDBNull(DestRow("Sucursal")) Then DestRow("Sucursal") = 0
 
             If String.IsNullOrWhiteSpace(ComprobanteRow("TipoCambio").ToString) Then
                 ' Blank numeric fields are set to 0 in the source row itself, so later reads of it
@@ -841,7 +842,7 @@ Public Class xSYSALIX110112
 
             If Not IsAutomatic Then
                 ' Focus follows the row being processed in interactive mode only.
-                ValidateFiles1GridView.FocusedRowHandle = Counter - 2
+                ValidateFiles1GridView.FocusedRowHandle = Counter - 1
             End If
         End Try
 
