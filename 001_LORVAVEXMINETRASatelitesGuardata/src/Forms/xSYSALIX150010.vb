@@ -72,13 +72,17 @@ Public Class xSYSALIX150010
 
     Private Sub AddBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles AddBarButtonItem.ItemClick
 
-        Using editForm = New AttachFilesForm()
-            editForm.gMaestraId = m_gMaestraId
-            editForm.ShowDialog()
-            ' Reloads whatever the dialog result is, so the grid shows any save made in the
-            ' dialog.
-            LoadData()
-        End Using
+        Try
+            Using editForm = New AttachFilesForm()
+                editForm.gMaestraId = m_gMaestraId
+                editForm.ShowDialog()
+                ' Reloads whatever the dialog result is, so the grid shows any save made in the
+                ' dialog.
+                LoadData()
+            End Using
+        Catch ex As Exception
+            MessageBox.Show(ex.Message(), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
     End Sub
 
     Private Sub EditBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles EditBarButtonItem.ItemClick
