@@ -183,7 +183,7 @@ Public Class xSYSALIX370010
             Me.Close()
 
         Catch ex As Exception
-
+            MessageBox.Show("No se pudieron guardar los datos: " & ex.Message, "Guardar", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
