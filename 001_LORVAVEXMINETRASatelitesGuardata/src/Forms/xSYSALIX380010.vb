@@ -76,6 +76,7 @@ Public Class xSYSALIX380010
                     x.MultiEmpresa = m_MultiEmpresa
                     x.List_dbConf = List_dbConf
                     x.ShowDialog()
+                    x.Dispose()
 
                 Else
 
@@ -106,6 +107,7 @@ Public Class xSYSALIX380010
                         xFrmVisor.GridControlDetalles.DataSource = Dt_Result_Det
                         xFrmVisor.GridView1.ExpandAllGroups()
                         xFrmVisor.ShowDialog()
+                        xFrmVisor.Dispose()
 
                     Else
 
