@@ -244,8 +244,8 @@ Public Class xSYSALIX390010
             Dim DT As DataTable
             ' The multi-company value chooses which set of saved connections is returned.
             DT = pConec_Import_SPBAL.GetEntityObjectList(MultiEmpresa)
-            ' An empty table becomes Nothing, so the grid shows no rows. Any exception also
-            ' returns Nothing, so a load failure looks the same as an empty list.
+            ' An empty table becomes Nothing, so the grid shows no rows. Any exception is shown
+            ' in a message and also returns Nothing.
             If DT.Rows.Count > 0 Then
 
                 Return DT
@@ -254,7 +254,7 @@ Public Class xSYSALIX390010
                 Return Nothing
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         Return Nothing
     End Function
