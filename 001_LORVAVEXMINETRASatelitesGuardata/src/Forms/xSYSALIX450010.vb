@@ -81,7 +81,7 @@ Public Class xSYSALIX450010
             Dim external As CLS_ExternalTable_InfoServerConfig = xSYSALIX460010.LoadConfig()
             Dim cfdiBindings As List(Of CLS_ExternalTable_InfoBindingFieldsField) = xSYSALIX460010.LoadFieldsConfig()
 
-            If externalInfo Is Nothing Then
+            If external Is Nothing Then
                 MessageBox.Show("No se encontró la configuración de conexión", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End If
@@ -118,10 +118,10 @@ Public Class xSYSALIX450010
             Dim filter As String = String.Format("ISNULL({0}, 0) = 0", CFDIProcesadoColumn.BindingFieldName)
 
             If Not String.IsNullOrEmpty(finicial) AndAlso Not String.IsNullOrEmpty(ffinal) Then
-                ' dateadd/datediff truncates both bounds to midnight, so a row stamped at 10:00 on
-                ' the final day falls outside the range. The dates are placed into the SQL text as
-                ' yyyy-MM-dd strings.
-                filter &= String.Format(" AND {0} BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)",
+                ' dateadd/datediff truncates both bounds to midnight; the upper bound is midnight of
+                ' the day after the final day, so every row of the final day is included. The dates
+                ' are placed into the SQL text as yyyy-MM-dd strings.
+                filter &= String.Format(" AND {0} >= dateadd(dd, datediff(dd, 0, '{1}'), 0) AND {0} < dateadd(dd, datediff(dd, 0, '{2}') + 1, 0)",
                                  CFDIFechaTimbradoColumn.BindingFieldName,
                                  finicial,
                                  ffinal)
@@ -202,10 +202,13 @@ Public Class xSYSALIX450010
 
                                 Catch xmlException As Exception
                                     Console.WriteLine(xmlException.Message)
+                                    FilesError.Add(xmlException.Message)
                                 Finally
                                     i += 1
                                 End Try
                             Next
+                        Else
+                            Exit Do
                         End If
 
                         ' Reset per batch so that the status updates below touch only this batch's
@@ -241,11 +244,21 @@ Public Class xSYSALIX450010
                     bitacoraExterna.Save(XMLIO.BitacoraInfo)
                 End Try
 
+                If FilesError.Count > 0 Then
+                    CallBack.FireEvent(New CLS_BackgroundResponseInfo With {
+                            .StepCustom = "ERROR",
+                            .MssgError = String.Format("ImportXML: {0}", String.Join(vbCrLf, FilesError))
+                    })
+                Else
+                    CallBack.FireEvent(New CLS_BackgroundResponseInfo With {
+                            .StepCustom = "FINISHED"
+                    })
+                End If
+            Else
+                MessageBox.Show("No se encontrarón registros para importar", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 CallBack.FireEvent(New CLS_BackgroundResponseInfo With {
                         .StepCustom = "FINISHED"
                 })
-            Else
-                MessageBox.Show("No se encontrarón registros para importar", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
             CallBack.FireEvent(New CLS_BackgroundResponseInfo With {
@@ -410,7 +423,6 @@ Public Class xSYSALIX450010
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.StackTrace, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            bEnableEvents = True
             Cursor = Cursors.Default
         End Try
     End Sub
