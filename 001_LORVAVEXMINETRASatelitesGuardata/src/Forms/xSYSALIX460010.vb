@@ -113,6 +113,7 @@ Public Class xSYSALIX460010
                 End If
 
                 Lista.Add(New EmpresaProjectConfig With {.RFC = Me.RFCTextEdit.Text, .ProjectId = Me.ProjectIdTextEdit.Text})
+                ProjectsGridControl.RefreshDataSource()
 
             Catch ex As Exception
                 MessageBox.Show($"OkSimpleButton_Click: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -149,6 +150,7 @@ Public Class xSYSALIX460010
         If Not String.IsNullOrEmpty(EmptyMsg) Then
             ' Cancelling Validating keeps focus in the RFC editor until the text is valid or
             ' cleared.
+            MessageBox.Show(EmptyMsg, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             e.Cancel = True
         End If
     End Sub
@@ -533,7 +535,7 @@ Public Class xSYSALIX460010
         Try
             GetDataBases()
         Catch ex As Exception
-            Throw New Exception($"DataBaseComboBoxEdit_Enter: {ex.Message}")
+            MessageBox.Show($"DataBaseComboBoxEdit_Enter: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
     End Sub
