@@ -40,9 +40,10 @@ Public NotInheritable Class ImportFailureForm
                 Dim detail_parts = row("Detail").ToString.Split("|"c)
                 If detail_parts.Length >= 5 Then
                     NewRow("Mother") = detail_parts(0)
-                    ' ImportDate is a DateTime column. Text that cannot be converted throws here,
-                    ' and the catch then empties the whole list, not just this row.
-                    NewRow("ImportDate") = detail_parts(1)
+                    ' ImportDate is a DateTime column. Text that cannot be converted leaves it
+                    ' empty for this row only.
+                    Dim importDate As DateTime
+                    If DateTime.TryParse(detail_parts(1), importDate) Then NewRow("ImportDate") = importDate
                     NewRow("Serial") = detail_parts(2)
                     NewRow("Description") = detail_parts(3)
                     NewRow("Detail") = detail_parts(4)
