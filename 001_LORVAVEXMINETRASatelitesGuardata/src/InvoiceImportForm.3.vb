@@ -229,7 +229,7 @@ Partial Public NotInheritable Class InvoiceImportForm
                                                             ' number, both pay-period dates and the uuid without
                                                             ' hyphens, so entries from the same file get
                                                             ' different keys.
-                                                            newGmaestra.ClaveNomina = String.Format("{0}-{1:ddMMyy}-{2:ddMMyy}-{3}-{4}", CFDI32.Receptor.rfc, Nom.NumEmpleado, Nom.FechaInicialPago.ToString("ddmmyy"), Nom.FechaFinalPago.ToString("ddmmyy"), newGmaestra.uuid.Replace("-", String.Empty), CFDI32.Conceptos(CERO).descripcion.Replace(",", String.Empty))
+                                                            newGmaestra.ClaveNomina = String.Format("{0}-{1:ddMMyy}-{2:ddMMyy}-{3}-{4}", CFDI32.Receptor.rfc, Nom.NumEmpleado, Nom.FechaInicialPago.ToString("ddMMyy"), Nom.FechaFinalPago.ToString("ddMMyy"), newGmaestra.uuid.Replace("-", String.Empty), CFDI32.Conceptos(CERO).descripcion.Replace(",", String.Empty))
                                                             newGmaestra.PeriodicidadPago = Nom.PeriodicidadPago
                                                             newGmaestra.FechaPago = Nom.FechaPago
 
@@ -419,35 +419,33 @@ Partial Public NotInheritable Class InvoiceImportForm
                                             Next
                                         End If
                                     End If
-
-                                    ' This is reached only when ForeignTradeInfos is not Nothing.
-                                    ' Otherwise the row stays "Factura Capturada", gets no id or
-                                    ' log message here, and its file is not moved.
-                                    row(Me.Observaciones) = "Guardada años 2009-2010 y 2011"
-
-                                    regdat.IdgMaestra = nueGmaestraId
-                                    row(Me.Identification) = nueGmaestraId
-                                    regdat.Message = row(Me.Observaciones)
-
-                                    ' `And` evaluates both sides, and each side guards its own
-                                    ' DBNull first.
-                                    If (Not IsDBNull(row(Me.descuento)) AndAlso Not String.IsNullOrEmpty(row(Me.descuento))) _
-                                        And (Not IsDBNull(row("VERSION")) AndAlso row("VERSION") <> 3.3) Then
-                                        ' The flags are passed by position, so reordering these
-                                        ' Adds changes which book each checkbox stands for.
-                                        Dim boki_s As New List(Of Boolean)
-                                        boki_s.Add(Me.chkComprobanteIngreso.Checked)
-                                        boki_s.Add(Me.chkComprobanteEgreso.Checked)
-                                        boki_s.Add(Me.chkTraslado.Checked)
-                                        boki_s.Add(Me.chkPago.Checked)
-                                        boki_s.Add(Me.chkNomina.Checked)
-                                        boki_s.Add(Me.chkIntereses.Checked)
-
-                                        Dim adicionales As New CLS_AdditionalComponentsBAL
-                                        adicionales.FillAdditionalBooks(row(Me.descuento), row(Me.pathZIP), boki_s)
-                                    End If
-                                    CLS_IoXMLBAL.Movexml(row(Me.pathZIP), cod, gcomprobante.InvoiceDate.ToString("M-yyyy"))
                                 End If
+
+                                ' This is reached whether or not ForeignTradeInfos is set.
+                                row(Me.Observaciones) = "Guardada años 2009-2010 y 2011"
+
+                                regdat.IdgMaestra = nueGmaestraId
+                                row(Me.Identification) = nueGmaestraId
+                                regdat.Message = row(Me.Observaciones)
+
+                                ' `And` evaluates both sides, and each side guards its own
+                                ' DBNull first.
+                                If (Not IsDBNull(row(Me.descuento)) AndAlso Not String.IsNullOrEmpty(row(Me.descuento))) _
+                                    And (Not IsDBNull(row("VERSION")) AndAlso row("VERSION") <> 3.3) Then
+                                    ' The flags are passed by position, so reordering these
+                                    ' Adds changes which book each checkbox stands for.
+                                    Dim boki_s As New List(Of Boolean)
+                                    boki_s.Add(Me.chkComprobanteIngreso.Checked)
+                                    boki_s.Add(Me.chkComprobanteEgreso.Checked)
+                                    boki_s.Add(Me.chkTraslado.Checked)
+                                    boki_s.Add(Me.chkPago.Checked)
+                                    boki_s.Add(Me.chkNomina.Checked)
+                                    boki_s.Add(Me.chkIntereses.Checked)
+
+                                    Dim adicionales As New CLS_AdditionalComponentsBAL
+                                    adicionales.FillAdditionalBooks(row(Me.descuento), row(Me.pathZIP), boki_s)
+                                End If
+                                CLS_IoXMLBAL.Movexml(row(Me.pathZIP), cod, gcomprobante.InvoiceDate.ToString("M-yyyy"))
                             End If
                             '----------------------------------------------
                         ElseIf row(Me.version) = 3.3 Then
