@@ -65,7 +65,7 @@ Partial Public NotInheritable Class InvoiceImportForm
         ' PRIMERA FASE.
         gmaestraobj = CLS_IoXMLBAL.CreategMaestraObject(drv)
 
-        Dim uuid_comprobante As String = gmaestraobj.uuid
+        Dim uuid_comprobante As String = gmaestraobj?.uuid
 
         cfd3_3 = Comprobante.LoadFromFile(CStr(drv("FullName")))
 
@@ -119,6 +119,7 @@ Partial Public NotInheritable Class InvoiceImportForm
             ' original UUID and later ones get a position suffix: with UUID X and three receipts
             ' the records are X, X.1 and X.2.
             If lnominas IsNot Nothing AndAlso lnominas.Count > 0 Then
+                Dim fechaMoverNomina As String = Nothing
                 For Each nomina In lnominas
                     ' Net pay is perceptions plus other payments minus deductions. For example,
                     ' 10,000 + 500 - 1,200 gives Subtotal 10,500, Descuento 1,200 and Total 9,300.
@@ -193,9 +194,9 @@ Partial Public NotInheritable Class InvoiceImportForm
                         gmaestraitem.IdgMaestra = gcomprobanteId
                         drv("gmaestra") = gcomprobanteId
                         gmaestraitem.Message = drv("resultado")
-                        ' The file is moved once for every receipt that saves successfully. The
-                        ' date, formatted dd-MM-yyyy, picks the target folder.
-                        CLS_IoXMLBAL.Movexml(CType(drv("FullName"), String), rutaarmada, gComprobante.InvoiceDate.ToString("dd-MM-yyyy"))
+                        ' The file is moved once, after the last receipt, if any receipt saves
+                        ' successfully. The date, formatted dd-MM-yyyy, picks the target folder.
+                        If fechaMoverNomina Is Nothing Then fechaMoverNomina = gComprobante.InvoiceDate.ToString("dd-MM-yyyy")
                     End If
                     ' The counter advances even when the save returned no id. Suffixes therefore
                     ' follow the receipt's position, not the number of saved records.
@@ -204,6 +205,7 @@ Partial Public NotInheritable Class InvoiceImportForm
                     ' next receipt.
                     gmaestraobj.ID = 0
                 Next
+                If fechaMoverNomina IsNot Nothing Then CLS_IoXMLBAL.Movexml(CType(drv("FullName"), String), rutaarmada, fechaMoverNomina)
             ElseIf cfd3_3.TipoDeComprobante = c_TipoDeComprobante.P Then
                 Dim mComplementosPagosBal As New CLS_ComplementosPagosBAL
                 Dim mListPagosReceived As List(Of CLS_Pago) = mComplementosPagosBal.GetListPagosFromXML(CType(drv("FullName"), String), True)
@@ -410,8 +412,7 @@ Partial Public NotInheritable Class InvoiceImportForm
     Private Sub OnBrowseFolderClick(ByVal sender As Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
 
         Try
-            brdBrowserDirectory.ShowDialog()
-            If Not String.IsNullOrEmpty(brdBrowserDirectory.SelectedPath) Then
+            If brdBrowserDirectory.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(brdBrowserDirectory.SelectedPath) Then
                 DirectCast(sender, DevExpress.XtraEditors.ButtonEdit).Text = brdBrowserDirectory.SelectedPath
             End If
         Catch ex As Exception
@@ -452,7 +453,7 @@ Partial Public NotInheritable Class InvoiceImportForm
 
         gmaestraobj = CLS_IoXMLBAL.CreategMaestraObject(drv)
         ' The master id comes from the grid row's gmaestra column.
-        gmaestraobj.ID = CInt(drv("gmaestra"))
+        If gmaestraobj IsNot Nothing Then gmaestraobj.ID = CInt(drv("gmaestra"))
 
         If gmaestraobj IsNot Nothing Then
             vigente = True
