@@ -66,10 +66,10 @@ Partial Public NotInheritable Class InvoiceListForm
 	End Sub
 
 	''' <summary>
-	''' Handles Activated, so it runs every time the form regains focus, not only once, and resets
-	''' the period to the current month and year each time.
+	''' Handles Shown, so it runs once when the form is first displayed and sets the period to the
+	''' current month and year.
 	''' </summary>
-	Private Sub SetDefaultPeriod() Handles Me.Activated
+	Private Sub SetDefaultPeriod() Handles Me.Shown
 		'Evento para llenar controles años y meses para periodo
 		SpinEditYear.EditValue = Now.Year
 		' The combo index is zero-based, so the month number minus one gives the index, e.g. March
