@@ -151,7 +151,7 @@ Partial NotInheritable Class InvoiceListForm
         Me.RibbonControl.ExpandCollapseItem.Id = 0
         Me.RibbonControl.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.btnCaptureOption1, Me.btnCaptureOption2, Me.btnPolizaContable, Me.btnInsertRow, Me.btnUpdate, Me.bbtnActivityLogUpdate, Me.bbtnActivityLogNeeds, Me.btnReady, Me.btnExportIFRS, Me.btnExportIFRSBulk, Me.btnAccountingControl, Me.btnExportModifyPoliza, Me.btnEditExcludeImportFromReport, Me.btnEditExcludeImportFromReportAll, Me.btnViewRecord, Me.bbtnAddCancel, Me.bbtnAddAccount, Me.btnAddGroup, Me.btnActionRevalue, Me.btnAddGuarantee, Me.btnActionReload, Me.btnActionReloadAll, Me.btnDelete, Me.btnPDF, Me.btnDeleteTracking, Me.btnPrepaidExpenses, Me.btnFunctionalAmortization})
         Me.RibbonControl.LargeImages = Me.RibbonLargeImageCollection
-        Me.RibbonControl.MaxItemId = 55
+        Me.RibbonControl.MaxItemId = 56
         Me.RibbonControl.PageCategories.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPageCategory() {Me.GridToolsPageCategory})
         Me.RibbonControl.PageCategoryAlignment = DevExpress.XtraBars.Ribbon.RibbonPageCategoryAlignment.Left
         Me.RibbonControl.Pages.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPage() {Me.RibbonPage2})
@@ -370,7 +370,7 @@ Partial NotInheritable Class InvoiceListForm
         '
         Me.btnAddGuarantee.Caption = StringLookup.a(1663663534)
         Me.btnAddGuarantee.Description = StringLookup.a(1663663575)
-        Me.btnAddGuarantee.Id = 30
+        Me.btnAddGuarantee.Id = 55
         Me.btnAddGuarantee.ImageOptions.LargeImageIndex = 29
         Me.btnAddGuarantee.Name = StringLookup.a(1663663630)
         ToolTipTitleItem1.Text = StringLookup.a(1663663651)
