@@ -18,9 +18,7 @@ Public Class GenerarTxtNominaForm
 
     Private Sub DirSalidaButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles DirSalidaButtonEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-
-            If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 Dim txtEdit As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
                 txtEdit.Text = FolderBrowserDialog1.SelectedPath
             End If
@@ -31,9 +29,7 @@ Public Class GenerarTxtNominaForm
 
     Private Sub DirEntradaButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles DirEntradaButtonEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-
-            If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 Dim txtEdit As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
                 txtEdit.Text = FolderBrowserDialog1.SelectedPath
             End If
@@ -50,7 +46,7 @@ Public Class GenerarTxtNominaForm
             Me.Cursor = Cursors.WaitCursor
             Try
                 Dim oDirectorioEntrada As String = DirEntradaButtonEdit.Text
-                If Not String.IsNullOrEmpty(oDirectorioEntrada) Then
+                If Not String.IsNullOrEmpty(oDirectorioEntrada) AndAlso Not String.IsNullOrEmpty(DirSalidaButtonEdit.Text) Then
                     If (MessageBox.Show(String.Format("Desea Importar de la carpeta seleccionada ?" & vbNewLine & "{0}", oDirectorioEntrada.Trim), "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes) Then
                         GetDirectoryFiles(oDirectorioEntrada, False)
                     End If
@@ -180,6 +176,7 @@ Public Class GenerarTxtNominaForm
                         ' Only files whose XML has a Nomina table with at least one row produce
                         ' output.
                         If (Not ds Is Nothing) And ds.Tables.Contains("Nomina") And ds.Tables("Nomina").Rows.Count > 0 Then
+                            uuid = String.Empty
                             If (Not ds.Tables("TimbreFiscalDigital") Is Nothing) Then
                                 uuid = CStr(ds.Tables("TimbreFiscalDigital").Rows(0)("UUID"))
                             End If
