@@ -114,8 +114,8 @@ Public Class ImportConfigForm
                         Dim intConf As Integer
 
                         With lsvVirtualBooks.SelectedItems(0)
-                            ' CInt throws if the id text is not numeric. The Catch below handles
-                            ' it silently.
+                            ' CInt throws if the id text is not numeric. The Catch below reports
+                            ' it to the user.
                             intConf = CInt(.SubItems(1).Text)
 
                             INFO_Imp = CLS_Imp.GetEntityObject(intConf)
@@ -124,12 +124,14 @@ Public Class ImportConfigForm
                             ' its id.
                             If INFO_Imp IsNot Nothing Then
 
-                                With New ConfigEditForm
+                                Using frmEdit As New ConfigEditForm
+                                    With frmEdit
 
-                                    .IdConf = intConf
+                                        .IdConf = intConf
 
-                                    .ShowDialog()
-                                End With
+                                        .ShowDialog()
+                                    End With
+                                End Using
 
                             End If
 
@@ -139,7 +141,7 @@ Public Class ImportConfigForm
 
             
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Finally
 
                     ' Closes the wait form if one was left visible, so it does not outlive this
