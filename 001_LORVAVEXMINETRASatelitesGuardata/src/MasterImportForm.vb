@@ -61,7 +61,7 @@ Partial Public NotInheritable Class MasterImportForm
                     MessageBox.Show("Debe Seleccionar un año apartir del 2012" + "", "Advertencia", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     Me.bEnableEvents = True : Return
                 Else
-                    If nMonth < 0 Then
+                    If nMonth < 1 Then
                         MessageBox.Show("Debe Seleccionar un mes...", "Advertencia", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                         Me.bEnableEvents = True : Return
                     Else
