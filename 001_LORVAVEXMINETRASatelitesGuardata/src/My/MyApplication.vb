@@ -39,9 +39,9 @@ Namespace My
                 If LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString) Then
                     If LORVAVEX.EVRERA.GLOBAL.gUsuario Is Nothing OrElse LORVAVEX.EVRERA.GLOBAL.gUsuario.Login.Trim = "" Then
                         If e.CommandLine.Count > 0 Then
-                            ' The first argument is the login and the second is passed with it to
-                            ' ExistUsuario_; an unknown user ends the app.
-                            If CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
+                            ' The first argument is the login and the second (empty when absent) is
+                            ' passed with it to ExistUsuario_; an unknown user ends the app.
+                            If CLS_USUARIO.ExistUsuario_(e.CommandLine(0), If(e.CommandLine.Count > 1, e.CommandLine(1), String.Empty)) Then
                                 ' Este login se obtiene linia de comandos
                                 LORVAVEX.EVRERA.GLOBAL.gUsuario = CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
                             Else
