@@ -211,6 +211,7 @@ Public Class ConnectionImportForm
 
             Close()
         Catch ex As Exception
+            MessageBox.Show("No se guardaron los datos. Detalle:" & ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
