@@ -188,7 +188,7 @@ Public NotInheritable Class PrincipalMenuOptions
                         Me.ExportMaestraPdfToDirectory(Me.ParameterList(0))
                     End If
                 Case StringLookup.a(1663632521)
-                    If Me.ParameterList.Count > 0 Then
+                    If Me.ParameterList.Count > 1 Then
                         Me.RunHelperProcessForCompany(Me.ParameterList(0), CInt(Me.ParameterList(1)))
                     End If
                 Case StringLookup.a(1663632568)
@@ -208,7 +208,7 @@ Public NotInheritable Class PrincipalMenuOptions
                         Me.ShowBookExport(Me.ParameterList(0))
                     End If
                 Case StringLookup.a(1663632576)
-                    Me.ShowCbForm(Me.ParameterList(0))
+                    Me.ShowCbForm(If(Me.ParameterList.Count > 0, Me.ParameterList(0), String.Empty))
                 Case StringLookup.a(1663632634)
                     Me.ShowReportByName(StringLookup.a(1663631489))
                 Case StringLookup.a(1663632628)
@@ -236,7 +236,11 @@ Public NotInheritable Class PrincipalMenuOptions
                 Case StringLookup.a(1663632720)
                     ShowVirtualImport()
                 Case StringLookup.a(1663632717)
-                    Me.ShowMbForm(CInt(Me.ParameterList(0)))
+                    If Me.ParameterList.Count > 0 Then
+                        Me.ShowMbForm(CInt(Me.ParameterList(0)))
+                    Else
+                        Me.ShowMbForm()
+                    End If
                 Case StringLookup.a(1663632710)
                     Me.ShowReportByName(StringLookup.a(1663631564))
                 Case StringLookup.a(1663632753)
@@ -256,7 +260,7 @@ Public NotInheritable Class PrincipalMenuOptions
                 Case StringLookup.a(1663632823)
                     Dim dateText As String = String.Empty
                     Dim noteText As String = String.Empty
-                    If Me.ParameterList IsNot Nothing Then
+                    If Me.ParameterList IsNot Nothing AndAlso Me.ParameterList.Count > 0 Then
                         If Me.ParameterList.Count > 0 Then
                             dateText = Me.ParameterList(0)
                         End If
@@ -348,6 +352,7 @@ Public NotInheritable Class PrincipalMenuOptions
     End Sub
 
     Private Sub CrearBuzon()
+        Dim exitCode As Integer = 0
         Try
             Me.pipe = New NamedPipeClientStream(StringLookup.a(1663632004))
             Dim oGuardata As New CLS_Guardata()
@@ -355,9 +360,12 @@ Public NotInheritable Class PrincipalMenuOptions
             AddHandler oGuardata.ProgressPercent, AddressOf Me.SendProgressToPipe
             oGuardata.ExecuteAssemblyBookStructure()
         Catch ex As Exception
-            Me.SendMessageToPipe(String.Format(StringLookup.a(1663632045), ex.Message))
+            exitCode = 1
+            If Me.pipe IsNot Nothing AndAlso Me.pipe.IsConnected Then
+                Me.SendMessageToPipe(String.Format(StringLookup.a(1663632045), ex.Message))
+            End If
         Finally
-            Environment.Exit(0)
+            Environment.Exit(exitCode)
         End Try
     End Sub
 
@@ -549,7 +557,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowClientComponents()
@@ -561,7 +569,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowSupplierComponents()
@@ -573,7 +581,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowProductComponents()
@@ -585,7 +593,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowProductSupplierComponents()
@@ -597,7 +605,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowWorkerComponents()
@@ -609,7 +617,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowProductWorkerComponents()
@@ -621,7 +629,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowLaForm()
@@ -888,6 +896,7 @@ Public NotInheritable Class PrincipalMenuOptions
                 oFrm.Dispose()
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -1095,6 +1104,7 @@ Public NotInheritable Class PrincipalMenuOptions
                     For position = 0 To uuids.Length - 1
                         maestraBal = New CLS_gMaestraBAL()
                         oMaestra = maestraBal.GetEntityObjectsByUUID(uuids(position))
+                        If oMaestra Is Nothing Then Continue For
                         reportBal = New CLS_ReportBAL()
                         If String.Compare(oMaestra.Origen, StringLookup.a(1663638719)) = 0 Then
                             oReport = reportBal.GetReport(StringLookup.a(1663638695))
@@ -1130,7 +1140,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowSupplierPayments()
@@ -1142,7 +1152,7 @@ Public NotInheritable Class PrincipalMenuOptions
 
         Dim oFrm As New LORVAVEX.MINETRA.WinForms.eBOOK.Forms.xEBC560013(psubset)
         oFrm.AllowEditLayout = True
-        oFrm.ShowDialog()
+        Me.ShowPreview(oFrm)
     End Sub
 
     Private Sub ShowBbForm()
@@ -1223,7 +1233,7 @@ Public NotInheritable Class PrincipalMenuOptions
             Dim oFrm As New DbForm()
             oFrm.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format(StringLookup.a(1663637960), ex.Message)), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(String.Format(StringLookup.a(1663637960), ex.Message), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
