@@ -55,7 +55,7 @@ Friend NotInheritable Class StartupApplication
                 ' Command-line sign-in runs only when no user is signed in yet; the arguments are
                 ' login, password, then an optional menu option and its parameters.
                 If ([GLOBAL].gUsuario Is Nothing OrElse [GLOBAL].gUsuario.Login.Trim = String.Empty) AndAlso e.CommandLine.Count > 0 Then
-                    If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
+                    If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), If(e.CommandLine.Count > 1, e.CommandLine(1), String.Empty)) Then
                         [GLOBAL].gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
                     Else
                         MessageBox.Show("Usuario o Password Invalidos.", "GUARDATA", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
