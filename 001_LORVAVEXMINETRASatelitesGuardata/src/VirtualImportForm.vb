@@ -78,9 +78,10 @@ Public NotInheritable Class VirtualImportForm
                         Dim ObjConf As New EntryEditForm
                         ObjConf.SaveFileIniDefault(Elemento)
                         ObjConf.ShowDialog()
+                        ObjConf.Dispose()
                     End If
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Finally
                     ' The Finally also runs on the Exit Sub above, so the guard flag is always
                     ' restored and any wait form is closed.
@@ -110,7 +111,6 @@ Public NotInheritable Class VirtualImportForm
                         Exit Sub
                     End If
                     Dim LstItmSelect As ListViewItem = ListView1.SelectedItems.Item(0)
-                    Dim ObjMDI As New ImportEditForm
                     Me.SetProgramMessage("Edicion")
                     Application.DoEvents()
                     bEnableEvents = False
