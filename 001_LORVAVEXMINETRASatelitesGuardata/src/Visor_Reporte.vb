@@ -326,7 +326,7 @@ Public Class Visor_Reporte
 
 
                     ' Days above this size are split into several sheets. 50000 keeps each sheet
-                    ' under the 65,536-row limit of the Excel8 (.xls) format used by SaveAs.
+                    ' under the 65,536-row limit of the Excel8 (.xls) format used by SaveAs for .xls files.
                     Dim RegsMax As Integer = 50000
                     If GenerateDataTable.Rows.Count > RegsMax Then
 
@@ -401,7 +401,7 @@ Public Class Visor_Reporte
                 MessageBox.Show("No se encontró información en el periodo seleccionado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 FinalFileName = ""
             Else
-                oWorkB.SaveAs(FinalFileName, SpreadsheetGear.FileFormat.Excel8)
+                oWorkB.SaveAs(FinalFileName, If(Path.GetExtension(FinalFileName).Equals(".xlsx", StringComparison.OrdinalIgnoreCase), SpreadsheetGear.FileFormat.OpenXMLWorkbook, SpreadsheetGear.FileFormat.Excel8))
                 oWorkB.Close()
             End If
 
@@ -422,6 +422,7 @@ Public Class Visor_Reporte
     Private Sub ExportExcelBarButtonItem_ItemClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles ExportExcelBarButtonItem.ItemClick
 
         Dim ExportFileName = CreateNameAndSelectPathFile()
+        If String.IsNullOrEmpty(ExportFileName) Then Exit Sub
         Dim StartDate As DateTime = FechaInicio.EditValue
         Dim EndDate As DateTime = FechaFin.EditValue
         Dim Origin As String = Origen
@@ -442,16 +443,16 @@ Public Class Visor_Reporte
             .Title = "Ingrese el nombre del archivo"
             }
 
-        SaveFileDialog.ShowDialog()
+        If SaveFileDialog.ShowDialog() <> DialogResult.OK Then Return ""
         Return SaveFileDialog.FileName
     End Function
     Public Sub ShowFileExport(ByVal FinalFileName)
         If File.Exists(FinalFileName) Then
-            If MessageBox.Show(String.Format("Información exportada, ¿Desea abrir el archivo Excel?\n"), "Seleccione una opción", MessageBoxButtons.YesNo) = DialogResult.Yes Then
+            If MessageBox.Show(String.Format("Información exportada, ¿Desea abrir el archivo Excel?" & vbCrLf), "Seleccione una opción", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                 Try
                     LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.OpenExcelFile(FinalFileName)
                 Catch ex As Exception
-                    Throw New Exception(ex.Message)
+                    MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
 
             End If
