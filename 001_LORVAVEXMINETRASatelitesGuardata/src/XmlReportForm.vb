@@ -54,16 +54,21 @@ Public Class XmlReportForm
             ' Save the document to a file and auto-indent the output.
             xmlDoc.Save(strFileName)
 
+            Me.tempFileName = strFileName
             wbEbookViewer.Navigate(strFileName)
-
-            Try
-                ' A failed delete is ignored so that it is not reported as a display error.
-                File.Delete(strFileName)
-            Catch
-            End Try
         Catch ex As Exception
             ' Only the message is kept, and the Load handler shows it to the user.
             Throw New Exception(ex.Message)
+        End Try
+    End Sub
+
+    Private tempFileName As String
+
+    Private Sub XmlReportForm_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Try
+            ' A failed delete is ignored so that it is not reported as a display error.
+            File.Delete(Me.tempFileName)
+        Catch
         End Try
     End Sub
 
