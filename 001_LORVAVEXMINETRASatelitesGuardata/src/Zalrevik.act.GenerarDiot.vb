@@ -94,9 +94,9 @@ Partial Public NotInheritable Class AutoImportForm
         Catch ex As Exception
             If Not IsMultiempresaUsingDepartment Then MessageBox.Show(ex.Message + BREAK_LINE + ex.StackTrace, TIT_ERRORPROC, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
-            ' Both flags are reset even after a failure, so the form stays usable and a later Load
-            ' can run setup again.
-            bStart = True
+            ' Events are re-enabled even after a failure, so the form stays usable; the start
+            ' guard stays off.
+            bStart = False
             bEnableEvents = True
             SetProgramMessage(String.Empty)
             Cursor = Cursors.Default
@@ -530,12 +530,12 @@ Partial Public NotInheritable Class AutoImportForm
 
     Private Sub PrintTSButton_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
 
+        ' The Return is before Try, so a refused click leaves bEnableEvents as it was.
+        If Not bEnableEvents Then Return
+
+        bEnableEvents = False
+
         Try
-
-            ' The Return is inside Try, so Finally still runs and sets bEnableEvents to True.
-            If Not bEnableEvents Then Return
-
-            bEnableEvents = False
 
             Cursor = Cursors.WaitCursor
 
@@ -554,17 +554,19 @@ Partial Public NotInheritable Class AutoImportForm
 
     Private Sub ExportButton_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
 
+        If Not bEnableEvents Then Return
+
+        bEnableEvents = False
+
         Try
-
-            If Not bEnableEvents Then Return
-
-            bEnableEvents = False
 
             Cursor = Cursors.WaitCursor
 
             CLS_Excel.ExportAndOpenExcelFile(GridControl)
 
-        Catch
+        Catch ex As Exception
+
+            MessageBox.Show(ex.Message + BREAK_LINE + ex.StackTrace, TIT_ERRORPROC, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         Finally
 
@@ -662,10 +664,9 @@ Partial Public NotInheritable Class AutoImportForm
 
         Try
 
-            FolderBrowserDialog.ShowDialog()
+            ' A cancelled dialog leaves SelectedPath as it was, so the box is only filled on OK.
+            If FolderBrowserDialog.ShowDialog() <> DialogResult.OK Then Return
 
-            ' A cancelled dialog leaves SelectedPath as it was, so a folder picked earlier is
-            ' written to the box again.
             If String.IsNullOrEmpty(FolderBrowserDialog.SelectedPath) Then Return
 
             TryCast(sender, DevExpress.XtraEditors.ButtonEdit).Text = FolderBrowserDialog.SelectedPath
@@ -682,6 +683,10 @@ Partial Public NotInheritable Class AutoImportForm
 #Region "Ver catalogo de cuentas"
 
     Private Sub tgv_Contab_electro_btn_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+
+        If Not bEnableEvents Then Return
+
+        bEnableEvents = False
 
         Try
 
@@ -701,7 +706,7 @@ Partial Public NotInheritable Class AutoImportForm
 
         Finally
 
-            ' This handler never clears bEnableEvents, yet Finally sets it to True.
+            ' Finally hands back the bEnableEvents guard this handler took.
             bEnableEvents = True
 
             Cursor = Cursors.Default
