@@ -286,10 +286,12 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
                     Select Case Me.TipoCancelacion
                         Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
-                            CancBll.ConsultarRespuestasPendientesDeClientes(0,
-                                                                            sMsg,
-                                                                            _EventsDic(c.RFC),
-                                                                            True)
+                            If _EventsDic.ContainsKey(c.RFC) Then
+                                CancBll.ConsultarRespuestasPendientesDeClientes(0,
+                                                                                sMsg,
+                                                                                _EventsDic(c.RFC),
+                                                                                True)
+                            End If
                         Case CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
                             CancBll.ConsultarRespuestasPendientesAProveedores(sMsg,
                                                                               True)
@@ -354,6 +356,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 MessageBox.Show(ex.Message, My.Resources.TXT_ErrorDeValidacion, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 If WaitForm.IsSplashFormVisible Then WaitForm.CloseWaitForm()
+                WaitForm.Dispose()
                 Me.SetProgramMessage(String.Empty)
                 Me.Cursor = Cursors.Default
                 Me.bEnableEvents = True
@@ -433,6 +436,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 MessageBox.Show(String.Format(My.Resources.TXT_GuardarDocSAT, ex.Message), My.Resources.TXT_ErrorDeValidacion, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 If WaitForm.IsSplashFormVisible Then WaitForm.CloseWaitForm()
+                WaitForm.Dispose()
                 Me.SetProgramMessage(String.Empty)
                 Me.bEnableEvents = True
                 Me.Cursor = Cursors.Default
