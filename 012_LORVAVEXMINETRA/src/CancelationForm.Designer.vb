@@ -109,7 +109,7 @@ Partial Class CancelationForm
         '
         Me.GridView.Columns.AddRange(New DevExpress.XtraGrid.Columns.GridColumn() {Me.IdentifierColumn, Me.NameColumn, Me.TypeColumn, Me.DateColumn, Me.RowIdColumn, Me.ValueColumn, Me.SummaryColumn, Me.TotalColumn, Me.CancelledColumn, Me.ObservationsColumn, Me.StatusColumn, Me.CancelableColumn, Me.CancellationStatusColumn})
         Me.GridView.GridControl = Me.DataGrid
-        Me.GridView.GroupSummary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Count, "Total", Nothing, "Folios seleccionados: {0:#,#}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Count, "Total", Me.SummaryColumn, "{0:c2}")})
+        Me.GridView.GroupSummary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Count, "Total", Nothing, "Folios seleccionados: {0:#,#}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Total", Me.SummaryColumn, "{0:c2}")})
         Me.GridView.Name = "GridView1"
         Me.GridView.OptionsBehavior.Editable = False
         Me.GridView.OptionsBehavior.ReadOnly = True
@@ -191,7 +191,7 @@ Partial Class CancelationForm
         Me.SummaryColumn.Caption = "Total"
         Me.SummaryColumn.FieldName = "Total"
         Me.SummaryColumn.Name = "SerieYFolio"
-        Me.SummaryColumn.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Count, "Total", "{0:c2}")})
+        Me.SummaryColumn.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Total", "{0:c2}")})
         Me.SummaryColumn.Visible = True
         Me.SummaryColumn.VisibleIndex = 7
         '
@@ -219,9 +219,9 @@ Partial Class CancelationForm
         'CancelledCheckEdit
         '
         Me.CancelledCheckEdit.AutoHeight = False
-        Me.CancelledCheckEdit.DisplayValueChecked = "No"
+        Me.CancelledCheckEdit.DisplayValueChecked = "Si"
         Me.CancelledCheckEdit.DisplayValueGrayed = "NA"
-        Me.CancelledCheckEdit.DisplayValueUnchecked = "Si"
+        Me.CancelledCheckEdit.DisplayValueUnchecked = "No"
         Me.CancelledCheckEdit.Name = "Cancelado"
         Me.CancelledCheckEdit.Tag = ""
         '
