@@ -175,7 +175,7 @@ Public NotInheritable Class CancelationForm
                 Dim Mensaje As String = String.Empty
                 If ListaDeRegistros.Count > 0 Then
                     If ListaDeRegistros.Count = 1 Then
-                        Mensaje = String.Format("¿Efectivamente desea iniciar el proceso la cancelación del CFDI Folio [{0}] Serie [{1}]?", GridView.GetRowCellValue(ListaDeRegistros(0), "Factura"), GridView.GetRowCellValue(ListaDeRegistros(0), "Receptor"))
+                        Mensaje = String.Format("¿Efectivamente desea iniciar el proceso la cancelación del CFDI Folio [{0}] Serie [{1}]?", GridView.GetRowCellValue(ListaDeRegistros(0), "Folio"), GridView.GetRowCellValue(ListaDeRegistros(0), "Serie"))
                     Else
                         Mensaje = String.Format("¿Efectivamente desea iniciar el proceso de cancelación para los {0} CFDI seleccionados?", ListaDeRegistros.Count)
                     End If
