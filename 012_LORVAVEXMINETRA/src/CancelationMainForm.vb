@@ -211,11 +211,12 @@ Public NotInheritable Class CancelationMainForm
 
             ' TimeInterval is in seconds. For example, 60 gives 60000 ms, and 2 gives 2000, which
             ' the floor below raises to 3000.
-            Me.timer.Interval = Me.config.GeneralConfig.TimeInterval * 1000
+            Dim iInterval = Me.config.GeneralConfig.TimeInterval * 1000
 
-            If Me.timer.Interval < 3000 Then
-                Me.timer.Interval = 3000
+            If iInterval < 3000 Then
+                iInterval = 3000
             End If
+            Me.timer.Interval = CInt(iInterval)
 
             Me.CheckNewInvoices()
         Catch exm As Exception
@@ -698,7 +699,9 @@ Public NotInheritable Class CancelationMainForm
                         Try
                             ' ActivateProject rewrites the global CONFIG connection strings. The
                             ' calls below in this iteration work against that project's databases.
-                            ActivateProject(project.ProjectId)
+                            If Not ActivateProject(project.ProjectId) AndAlso CStr(project.ProjectId) <> LORVAVEX.EVRERA.[GLOBAL].CONFIG.ProjectCode Then
+                                Throw New Exception("No se pudo activar el proyecto.")
+                            End If
                             Dim companyInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo()
 
                             If companyInfo Is Nothing Then
@@ -739,6 +742,7 @@ Public NotInheritable Class CancelationMainForm
 
                     If Not bErrorInLastSearch Then
                         bErrorInLastSearch = False
+                        iAttempsCountdown = 0
                     End If
                     ' Stamped even when every project failed, so the retry wait starts from now.
                     Me.SetLastClientCancellationToCache(Now)
@@ -783,7 +787,9 @@ Public NotInheritable Class CancelationMainForm
                     Me.WriteInLog(String.Concat("Se inicia búsqueda de cancelaciones de proveedores", bErrorInSearchData), True)
                     For Each project As CancelacionConfigProjectsConfig In Me.config.ProjectsConfig
                         Try
-                            Me.ActivateProject(project.ProjectId)
+                            If Not Me.ActivateProject(project.ProjectId) AndAlso CStr(project.ProjectId) <> LORVAVEX.EVRERA.[GLOBAL].CONFIG.ProjectCode Then
+                                Throw New Exception("No se pudo activar el proyecto.")
+                            End If
                             Dim companyInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo()
 
                             If companyInfo Is Nothing Then
@@ -834,6 +840,7 @@ Public NotInheritable Class CancelationMainForm
 
                     If Not Me.bErrorInLastSearchCountdownSupplier Then
                         Me.bErrorInLastSearchCountdownSupplier = False
+                        Me.bErrorInLastSearchCountdownLastSupplier = 0
                     End If
                     Me.SetLastSupplierCancellationToCache(Now)
                 End If
