@@ -53,11 +53,11 @@ Partial Public NotInheritable Class CancellationConfigForm
 			If ((txtEditor.Text.Length <> 12) AndAlso (txtEditor.Text.Length <> 13)) Then
 				errorMessage = "La RFC es inválida."
 			End If
-			' Up to four letters or spaces, then six date-shaped digits, then four letters or
+			' Up to four letters or spaces, then six date-shaped digits, then three letters or
 			' digits. The pattern has no anchors, so it may match anywhere in the text, and the
 			' length check bounds the total. Example: "ABC991231XY90" has 13 characters and
 			' passes.
-			Dim pattern As String = "(([A-Z]|[a-z]|\s){1,4})(([0-9]){2}[0-1][0-9][0-3][0-9])([A-Z]|[a-z]|[0-9]){2}([A-Z]|[a-z]|[0-9]){1}([0-9]|[A-Z]|[a-z]){1}"
+			Dim pattern As String = "(([A-Z]|[a-z]|\s){1,4})(([0-9]){2}[0-1][0-9][0-3][0-9])([A-Z]|[a-z]|[0-9]){2}([0-9]|[A-Z]|[a-z]){1}"
 			If Not Regex.Match(txtEditor.Text, pattern).Success Then
 				errorMessage = "La RFC es inválida."
 			End If
@@ -127,13 +127,13 @@ Partial Public NotInheritable Class CancellationConfigForm
 					Return
 				End If
 
-				If Me.gc.ProjectsConfig.Exists(Function(projectConfig) projectConfig.RFC = Me.textEditIdProyecto.Text) Then
-					MessageBox.Show(String.Format("La configuración para la RFC: {0} ya existe.", Me.textEditIdProyecto.Text), "Proyectos", MessageBoxButtons.OK, MessageBoxIcon.Information)
+				If Me.gc.ProjectsConfig.Exists(Function(projectConfig) projectConfig.RFC = Me.textEditRFC.Text) Then
+					MessageBox.Show(String.Format("La configuración para la RFC: {0} ya existe.", Me.textEditRFC.Text), "Proyectos", MessageBoxButtons.OK, MessageBoxIcon.Information)
 					Return
 				End If
 
 				Me.gc.ProjectsConfig.Add(New CancelacionConfigProjectsConfig With {
-					.RFC = Me.textEditIdProyecto.Text,
+					.RFC = Me.textEditRFC.Text,
 					.ProjectId = CInt(Me.textEditIdProyecto.Text)
 				})
 
