@@ -298,6 +298,9 @@ Partial Public NotInheritable Class CancellationForm
                 ' all projects.
                 Dim listaCancelados As List(Of String) = New List(Of String)()
                 For Each proyecto As CancelacionConfigProjectsConfig In _cancelConfig.ProjectsConfig
+                    If GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente AndAlso Not asociacionUUIDporRFC.ContainsKey(proyecto.RFC) Then
+                        Continue For
+                    End If
                     ActivateProject(proyecto.ProjectId)
                     SetCurrentProjectId(CStr(proyecto.ProjectId))
                     Dim objBal As New CLS_CancelacionCFDI()
