@@ -195,8 +195,8 @@ Partial Public NotInheritable Class CancellationForm
         Try
             For Each _projectCfg As CancelacionConfigProjectsConfig In _cancelConfig.ProjectsConfig
                 ' This sets the global connection settings to this project before its queries run
-                ' below.
-                ActivateProject(_projectCfg.ProjectId)
+                ' below. A failed switch to a project other than the one already loaded skips it.
+                If Not ActivateProject(_projectCfg.ProjectId) AndAlso CStr(_projectCfg.ProjectId) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Continue For
 
                 With New CLS_FacturasCancelacion_BAL
                     Dim _canceladoDt As DataTable = Nothing
