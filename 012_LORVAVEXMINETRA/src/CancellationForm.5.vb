@@ -62,7 +62,7 @@ Partial Public NotInheritable Class CancellationForm
                 Dim gv_SDK_EnSesion = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book
                 gv_AuditaNETExists = gv_SDK_EnSesion.ChkifBookExists("AuditaNET")
                 gv_SDK_EnSesion.ConnectionString = gf_ConnectionString
-                gv_ComprobantesSatelitesExists = gv_SDK_EnSesion.ChkifBookExists("ComprobantesSAT")
+                gv_ComprobantesSatelitesExists = gv_SDK_EnSesion.ChkifBookExists("gMaestra")
                 gv_GuardataExists = gv_SDK_EnSesion.ChkifBookExists("ComprobantesSAT")
 
                 For Each gf_FacturasCancelacion_Info_I As CLS_FacturasCancelacion_Info In gf_FacturasCancelacion_L
@@ -282,6 +282,7 @@ Partial Public NotInheritable Class CancellationForm
                         gf_gMaestraObservaciones_BAL = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraObservaciones_BAL
 
                         gf_GeneralConfig = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion()
+                        gv_UUIDSelectedOld = gv_UUIDSelected
 
                     End If
 
@@ -412,10 +413,6 @@ Partial Public NotInheritable Class CancellationForm
                         .StepCustom = BackgroundWorkStep.Error_EnviarPeticionesCancelacion,
                         .Obj = gf_gc_BKM_gView_Row,
                         .StrValue = ex.Message})
-                Finally
-                    ' This runs even when the row failed, so the next row with the same UUID does
-                    ' not select the project again.
-                    gv_UUIDSelectedOld = gv_UUIDSelected
                 End Try
             Next
 
@@ -507,12 +504,13 @@ Partial Public NotInheritable Class CancellationForm
                 ' fails.
                 Me.SetSelectedRfc(String.Empty)
 
-                Dim gf_Process As New Process
-                gf_Process.StartInfo.FileName = "ExternalTool.exe"
-                gf_Process.StartInfo.Arguments = gv_Arguments
-                gf_Process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-                gf_Process.Start()
-                gf_Process.WaitForExit()
+                Using gf_Process As New Process
+                    gf_Process.StartInfo.FileName = "ExternalTool.exe"
+                    gf_Process.StartInfo.Arguments = gv_Arguments
+                    gf_Process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+                    gf_Process.Start()
+                    gf_Process.WaitForExit()
+                End Using
             End If
         Catch ex As Exception
         End Try
