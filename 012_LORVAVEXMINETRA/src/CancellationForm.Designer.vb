@@ -318,7 +318,7 @@ Partial Class CancellationForm
         Me.GridColumn15.Caption = "Total"
         Me.GridColumn15.FieldName = "Total"
         Me.GridColumn15.Name = "GridColumn15"
-        Me.GridColumn15.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Count, "Total", "Total:{0:n2}")})
+        Me.GridColumn15.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Total", "Total:{0:n2}")})
         Me.GridColumn15.Visible = True
         Me.GridColumn15.VisibleIndex = 12
         Me.GridColumn15.Width = 94
