@@ -106,6 +106,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.SetProgramMessage(String.Empty)
                 Me.bEnableEvents = True
                 Me.Cursor = Cursors.Default
+                SplashScreenManager1.Dispose()
             End Try
         End If
 
@@ -194,6 +195,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.SetProgramMessage(String.Empty)
                 Me.Cursor = Cursors.Default
                 Me.bEnableEvents = True
+                SplashScreenManager1.Dispose()
             End Try
         End If
     End Sub
@@ -277,13 +279,14 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.SetProgramMessage(String.Empty)
                 Me.Cursor = Cursors.Default
                 Me.bEnableEvents = True
+                SplashScreenManager1.Dispose()
             End Try
         End If
     End Sub
 
     ''' <summary>
     ''' Calls OpenRejectionDialog with True. ResumeEventsAndRun is the same except that it passes
-    ''' False. bEnableEvents is turned back on only when the call returns normally.
+    ''' False. bEnableEvents is turned back on whether the call returns normally or throws.
     ''' </summary>
     Private Sub SuspendEventsAndRun(ByVal sender As Object, ByVal e As ItemClickEventArgs)
 
@@ -297,6 +300,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.bEnableEvents = True
             End If
         Catch ex As Exception
+            Me.bEnableEvents = True
             MessageBox.Show(String.Format("Ocurrió la siguiente excepción: {0}", ex.Message), Global.ResourceStrings.GetString(-1354089608), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         End Try
     End Sub
@@ -316,6 +320,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 Me.bEnableEvents = True
             End If
         Catch ex As Exception
+            Me.bEnableEvents = True
             MessageBox.Show(String.Format("Ocurrió la siguiente excepción: {0}", ex.Message), Global.ResourceStrings.GetString(-1354089608), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         End Try
     End Sub
