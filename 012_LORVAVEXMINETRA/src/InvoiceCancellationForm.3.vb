@@ -48,9 +48,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             For Each proj In CancelConfig.ProjectsConfig
 
                 ' Order matters: the global connection settings are switched to this project
-                ' before its business objects are created and queried. A failed switch returns
-                ' False and the loop still runs.
-                TryLoadProject(proj.ProjectId)
+                ' before its business objects are created and queried. A failed switch to a
+                ' project other than the one already loaded skips that project.
+                If Not TryLoadProject(proj.ProjectId) AndAlso proj.ProjectId <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Continue For
 
                 Dim ObjBusFacCancel As New CLS_FacturasCancelacion_BAL
 
