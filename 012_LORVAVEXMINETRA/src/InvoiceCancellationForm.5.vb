@@ -45,13 +45,14 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                         currentDate = DateTime.Now
                                         currentDateMonth = currentDate.Year
                                     Else
-                                        lastDateMonth = lastDate.Month
+                                        lastDateMonth = lastDate.Year * 12 + lastDate.Month
                                         currentDate = DateTime.Now
-                                        currentDateMonth = currentDate.Month
+                                        currentDateMonth = currentDate.Year * 12 + currentDate.Month
                                     End If
                                     ' With TypeRejectPrevious "R" years are compared, otherwise
-                                    ' months. For example, in month mode with RejectPrevious = 1,
-                                    ' a request dated March checked in April gives 3 <= 4 - 1, so
+                                    ' months counted with their year. For example, in month mode
+                                    ' with RejectPrevious = 1, a request dated March checked in
+                                    ' April of the same year is one month older, so
                                     ' it is rejected here. One dated April is not, and falls to
                                     ' the Else branch.
                                     If (lastDateMonth <= currentDateMonth - CancelConfig.GeneralConfig.RejectPrevious) Then
@@ -170,6 +171,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             If splash.IsSplashFormVisible Then
                 splash.CloseWaitForm()
             End If
+            splash.Dispose()
             ' Status message and cursor are reset on every exit, including after an error.
             MyBase.SetProgramMessage(String.Empty)
             Me.Cursor = Cursors.Default
@@ -221,6 +223,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' The dialog is modal, and the grid is reloaded after it closes, whatever the user
                 ' did in it.
                 verMotivoCancelacion.ShowDialog()
+                verMotivoCancelacion.Dispose()
                 GridControl1.DataSource = GetCancelationTable(True)
             End If
         Catch ex As Exception
