@@ -183,7 +183,7 @@ Partial Public Class ComprobanteImportForm2
                             ' including CompanyInfo and the datasets built from
                             ' gMaestraBAL.ConnectionString, is created after it for the chosen
                             ' branch.
-                            Me.ChangeConfig99Connection(CInt(Me.SucursalLookUpEdit.EditValue))
+                            If Not Me.ChangeConfig99Connection(CInt(Me.SucursalLookUpEdit.EditValue)) Then Throw New Exception($"No se pudo cambiar la conexión al proyecto {Me.SucursalLookUpEdit.EditValue}")
 
                             Dim bitacoraInfoV2 As CLS_BitacoraInfo = Nothing
                             Dim gMaestraInfo As New CLS_gMaestraInfo
@@ -242,7 +242,7 @@ Partial Public Class ComprobanteImportForm2
                                             ' below, so each matching company gets its own
                                             ' CompanyInfo and datasets instead of those of the
                                             ' previous match.
-                                            Me.ChangeConfig99Connection(XDE.IdProject)
+                                            If Not Me.ChangeConfig99Connection(XDE.IdProject) Then Throw New Exception($"No se pudo cambiar la conexión al proyecto {XDE.IdProject}")
 
                                             Dim bitacoraInfoV2 As CLS_BitacoraInfo = Nothing
                                             Dim gMaestraInfo As New CLS_gMaestraInfo
@@ -293,6 +293,9 @@ Partial Public Class ComprobanteImportForm2
                 MessageBox.Show(ex.Message & vbCrLf & ex.StackTrace, "Informacion", MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
 
             Finally
+
+                ' The connection goes back to the starting company, as after a folder import.
+                If LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode <> OriginalProjectId Then Me.ChangeConfig99Connection(OriginalProjectId)
 
                 ' Termina la espera del cursor
                 Me.bEnableEvents = True
