@@ -152,6 +152,9 @@ Partial Public Class ComprobanteImportForm2
 
     Private Sub PreviewBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles PreviewBarButtonItem.ItemClick
 
+        ' A refused click leaves before Try, so Finally does not reopen another handler's guard.
+        If Not bEnableEvents Then Return
+
         Try
 
             If bEnableEvents = True Then
@@ -174,6 +177,8 @@ Partial Public Class ComprobanteImportForm2
 
     Private Sub ExcelBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles ExcelBarButtonItem.ItemClick
 
+        If Not bEnableEvents Then Return
+
         Try
             If bEnableEvents = True Then
 
@@ -182,8 +187,8 @@ Partial Public Class ComprobanteImportForm2
 
                 CLS_Excel.ExportAndOpenExcelFile(ValidatedFilesGridControl)
             End If
-        Catch
-
+        Catch ex As Exception
+            MessageBox.Show(ex.Message & vbNewLine & ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
             bEnableEvents = True
             Me.Cursor = Cursors.Default
