@@ -11,6 +11,7 @@ Public Class CancelledAckViewForm
 
 #Region " Propiedades privadas "
     Dim m_gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo
+    Dim m_FileName As String = String.Empty
 
 #End Region
 
@@ -44,6 +45,14 @@ Public Class CancelledAckViewForm
         End Try
     End Sub
 
+    Private Sub CancelledAckViewForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Try
+            If Not String.IsNullOrEmpty(m_FileName) Then IO.File.Delete(m_FileName)
+        Catch ex As Exception
+            'Error silencioso
+        End Try
+    End Sub
+
     Private Sub StartXMLView()
         Try
             Dim DocumentXML As New Xml.XmlDocument
@@ -65,11 +74,8 @@ Public Class CancelledAckViewForm
 
             WebBrowser1.Navigate(FileName)
 
-            Try
-                IO.File.Delete(FileName)
-            Catch ex As Exception
-                'Error silencioso
-            End Try
+            ' The file is deleted when the form closes, after the browser has loaded it.
+            m_FileName = FileName
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
