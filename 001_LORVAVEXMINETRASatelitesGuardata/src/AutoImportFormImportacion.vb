@@ -61,7 +61,7 @@ Partial Public Class AutoImportForm
             Dim ogMaestra As CLS_gMaestraInfo = CLS_IoXMLBAL.CreategMaestraObject(dr, SystemConnectionString)
             ' Kept as the base for the "$_n" suffixes, because ogMaestra.uuid is overwritten
             ' inside the receipt loop.
-            Dim uuid As String = ogMaestra.uuid
+            Dim uuid As String = If(ogMaestra Is Nothing, String.Empty, ogMaestra.uuid)
 
             Dim Comprobante As cfdv3_3.Comprobante = cfdv3_3.Comprobante.LoadFromFile(CType(dr(CAMPO_PDF_XML), String))
             If Not ogMaestra Is Nothing Then
@@ -331,13 +331,12 @@ Partial Public Class AutoImportForm
 
     ''' <summary>
     ''' fdbCarpeta is shared by the source and destination buttons, and its SelectedPath carries
-    ''' over between uses. If sender is not a ButtonEdit, the resulting error is shown in the
-    ''' message box.
+    ''' over between uses, so the box is only filled on OK. If sender is not a ButtonEdit, the
+    ''' resulting error is shown in the message box.
     ''' </summary>
     Private Sub BrowseSourceFolderClick(sender As Object, e As ButtonPressedEventArgs)
         Try
-            fdbCarpeta.ShowDialog()
-            If Not String.IsNullOrEmpty(fdbCarpeta.SelectedPath) Then
+            If fdbCarpeta.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(fdbCarpeta.SelectedPath) Then
                 TryCast(sender, ButtonEdit).Text = fdbCarpeta.SelectedPath
             End If
         Catch ex As Exception
@@ -346,12 +345,11 @@ Partial Public Class AutoImportForm
     End Sub
 
     ''' <summary>
-    ''' Same shared dialog as the source button, and the same carry-over of SelectedPath.
+    ''' Same shared dialog as the source button, filled only on OK as well.
     ''' </summary>
     Private Sub BrowseDestinationFolderClick(sender As Object, e As ButtonPressedEventArgs)
         Try
-            fdbCarpeta.ShowDialog()
-            If Not String.IsNullOrEmpty(fdbCarpeta.SelectedPath) Then
+            If fdbCarpeta.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(fdbCarpeta.SelectedPath) Then
                 TryCast(sender, ButtonEdit).Text = fdbCarpeta.SelectedPath
             End If
         Catch ex As Exception
