@@ -171,6 +171,19 @@ Public Class MenuOptionTests
         Assert.Matches("FROM\s+\[" & Maestra & "\]", Text)
     End Sub
 
+    ''' <summary>An attachment saved again from a file that can no longer be read (moved since it was attached): the save fails and the stored copy stays.</summary>
+    <Fact>
+    Public Sub An_attachment_saved_again_from_a_file_that_cant_be_read_keeps_its_stored_copy()
+        Dim Files As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach()
+        Dim Stored As Integer = Files.Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo With {.AttachDate = Today, .IdSec = 1, .ProgramSec = "GuardataFilesAttached", .FileName = "Contrato.pdf", .FileData = {1, 2, 3}, .ContentType = "pdf"})
+        Dim Attached As New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_FilesAttechedInfo With {.Id = 1, .gMaestraId = 1, .Nombre = "Contrato", .Ruta_Archivo = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".pdf"), .FileUploadedId = Stored}
+        Using Window As New Forms.AttachFilesForm() With {.gMaestraId = 1, .FilesAttachedInfo = Attached}, Closer As New DialogCloser()
+            Window.Show()
+            GetType(Forms.AttachFilesForm).GetMethod("SaveBarButtonItem_ItemClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+        End Using
+        Assert.NotNull(Files.GetFileAttach(Stored, False))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
         LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
