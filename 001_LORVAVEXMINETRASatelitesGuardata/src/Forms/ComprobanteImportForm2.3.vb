@@ -546,7 +546,7 @@ Partial Public Class ComprobanteImportForm2
                 CONFIG.SystemConnectionString = connProcnasa
                 Import(row, counter, BitacoraInfo, processedPath, errorPath)
             End If
-            If connMinetra <> "" Then
+            If connMinetra <> "" AndAlso connMinetra <> connProcnasa Then
                 CONFIG.SystemConnectionString = connMinetra
                 Import(row, counter, BitacoraInfo, processedPath, errorPath)
             End If
