@@ -107,6 +107,7 @@ Namespace Forms
 
             'Viene el complemento de recibos
             If oNomina3_3 IsNot Nothing AndAlso oNomina3_3.Count > 0 Then
+                Dim ProcessedSubPath As String = Nothing
                 For Each nomina In oNomina3_3
                     ' For example, TotalPercepciones 10000 plus TotalOtrosPagos 500 gives 10500.
                     ' With TotalDeducciones 1500, neto is 9000.
@@ -197,14 +198,16 @@ Namespace Forms
                         Row("IdgMaestra") = GMaestraID
                         BitacoraInfo.Message = CType(Row("ResultMessage"), String)
                         ' The folder suffix comes from the invoice date, e.g. March 2018 gives
-                        ' "_201803".
-                        Call CLS_IoXMLBAL.Movexml(CType(Row("FullFileName"), String), ProcessedPath, gComprobanteInfoLocal.InvoiceDate.ToString("_yyyyMM"))
+                        ' "_201803". The file is moved once, after the last receipt, which still
+                        ' reads it.
+                        ProcessedSubPath = gComprobanteInfoLocal.InvoiceDate.ToString("_yyyyMM")
                     End If
                     iterator += 1
                     ' The ID is cleared so the next receipt is saved without this record's ID. The
                     ' payment loop does the same before each save.
                     gMaestraInfo.ID = 0
                 Next
+                If ProcessedSubPath IsNot Nothing Then Call CLS_IoXMLBAL.Movexml(CType(Row("FullFileName"), String), ProcessedPath, ProcessedSubPath)
 
             Else
                 'No es Recibo y ya tenemos el gMaestraInfo así que vamos a checar si es de Pago
