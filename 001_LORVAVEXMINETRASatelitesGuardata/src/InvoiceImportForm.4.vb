@@ -272,13 +272,13 @@ Partial Public NotInheritable Class InvoiceImportForm
                         cptaEx += 1
                     Next
 
-                    ' The id reported back belongs to the last payment's record. This branch
-                    ' returns without moving the file. When no payment list is returned, no result
-                    ' is written to the row.
+                    ' The id reported back belongs to the last payment's record. When no payment
+                    ' list is returned, no result is written to the row.
                     drv("resultado") = "Proceso Exitoso"
                     gmaestraitem.IdgMaestra = comprobanteId
                     drv("gmaestra") = comprobanteId
                     gmaestraitem.Message = drv("resultado")
+                    If comprobanteId > 0 Then CLS_IoXMLBAL.Movexml(CType(drv("FullName"), String), rutaarmada, gComprobantePago.InvoiceDate.ToString("dd-MM-yyyy"))
 
                     Exit Sub
                 End If
