@@ -145,7 +145,7 @@ Partial Class GuardataImportForm
         Me.RibbonControl.ExpandCollapseItem.Id = 0
         Me.RibbonControl.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.ExpandBarButtonItem, Me.ColapsBarButtonItem, Me.VerXMLBarButtonItem, Me.VerPdfBarButtonItem, Me.VerPrintFormatBarButtonItem, Me.AgrupacionBarButtonItem, Me.CambiarañoBarButtonItem, Me.ReportsBarButtonItem, Me.FiltrarBarButtonItem, Me.SearchBarButtonItem, Me.ExportExcelBarButtonItem, Me.PrintPreviewBarButtonItem, Me.DownloadXMLBarButtonItem, Me.DownloadPDFBarButtonItem, Me.SeleccionarSINFBarButtonItem, Me.ShowCancelledBarButtonItem, Me.ShowInfoBarButtonItem, Me.ValidateBarButtonItem, Me.CancelarBarButtonItem, Me.DesmarcarPolizaBarButtonItem, Me.CrearGruposBarButtonItem, Me.GruposBarButtonItem, Me.DescargarAcuseCanceladoBarButtonItem, Me.VerAcuseCanceladoBarButtonItem, Me.ValidarVsSATBarButtonItem, Me.ExportarZalbenobarButtonItem, Me.TrabajadoresZalbenobarButtonItem})
         Me.RibbonControl.LargeImages = Me.LargeImageCollection
-        Me.RibbonControl.MaxItemId = 55
+        Me.RibbonControl.MaxItemId = 56
         Me.RibbonControl.PageCategories.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPageCategory() {Me.RibbonPageCategory1})
         Me.RibbonControl.PageCategoryAlignment = DevExpress.XtraBars.Ribbon.RibbonPageCategoryAlignment.Left
         Me.RibbonControl.Pages.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPage() {Me.RibbonPage1})
@@ -364,7 +364,7 @@ Partial Class GuardataImportForm
         '
         Me.DesmarcarPolizaBarButtonItem.Caption = "Desmarcar Poliza"
         Me.DesmarcarPolizaBarButtonItem.Description = "Desmarca el comprobante para su poliza pueda ser vuelta a generar."
-        Me.DesmarcarPolizaBarButtonItem.Id = 30
+        Me.DesmarcarPolizaBarButtonItem.Id = 55
         Me.DesmarcarPolizaBarButtonItem.ImageOptions.LargeImageIndex = 29
         Me.DesmarcarPolizaBarButtonItem.Name = "DesmarcarPolizaBarButtonItem"
         ToolTipTitleItem1.Text = "Demarcar Poliza"
