@@ -269,9 +269,9 @@ Partial Public NotInheritable Class InvoiceListForm
                                 End If
 
                                 ' Whatever the permission or the provider's reply, the invoice is
-                                ' marked cancelled and invalid, then saved and logged.
+                                ' marked invalid, then saved and logged; it is cancelled only by a
+                                ' reply.
                                 itemSelected.IsValid = False
-                                itemSelected.Cancelado = True
                                 itemSelected.Informacion = "Cancelado"
                                 mCFDLogic.Save(itemSelected)
                                 CLS_BitacoraBAL.PushBitacora(Enumerador.enumOpciones.Cancel,
