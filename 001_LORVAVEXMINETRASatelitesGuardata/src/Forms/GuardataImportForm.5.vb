@@ -92,10 +92,7 @@ Partial Public Class GuardataImportForm
 
                 If TempGridCheckMarksSelection IsNot Nothing Then
                     If TempGridCheckMarksSelection.SelectedCount > 0 AndAlso Not TempGridCheckMarksSelection.IsSelectedAll Then
-                        FolderBrowserDialog1.ShowDialog()
-
-
-                        Dim _path As String = FolderBrowserDialog1.SelectedPath
+                        Dim _path As String = If(FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK, FolderBrowserDialog1.SelectedPath, String.Empty)
 
                         If Not String.IsNullOrEmpty(_path) Then
                             For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
@@ -146,8 +143,7 @@ Partial Public Class GuardataImportForm
             Try
                 If TempGridCheckMarksSelection IsNot Nothing Then
                     If TempGridCheckMarksSelection.SelectedCount > 0 AndAlso Not TempGridCheckMarksSelection.IsSelectedAll Then
-                        FolderBrowserDialog1.ShowDialog()
-                        Dim _path As String = FolderBrowserDialog1.SelectedPath
+                        Dim _path As String = If(FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK, FolderBrowserDialog1.SelectedPath, String.Empty)
                         Dim cuenta As Integer = 0
                         If Not String.IsNullOrEmpty(_path) Then
                             For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
