@@ -399,13 +399,12 @@ Namespace Forms
 #Region "Eventos de Buzón de Entrada"
 
         ''' <summary>
-        ''' The chosen folder is written only when the dialog leaves a non-empty SelectedPath.
+        ''' The chosen folder is written only when the dialog is confirmed with a non-empty SelectedPath.
         ''' Errors are shown with the stack trace.
         ''' </summary>
         Private Sub ImportXMLRecibidasEdit_ButtonClick(ByVal sender As Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibidasEdit.ButtonClick
             Try
-                Me.FolderBrowserDialog1.ShowDialog()
-                If Not String.IsNullOrEmpty(Me.FolderBrowserDialog1.SelectedPath) Then
+                If Me.FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(Me.FolderBrowserDialog1.SelectedPath) Then
                     Dim s As DevExpress.XtraEditors.ButtonEdit
                     s = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
                     s.Text = Me.FolderBrowserDialog1.SelectedPath
@@ -417,8 +416,7 @@ Namespace Forms
 
         Private Sub ImportXMLRecibosEdit_ButtonClick(ByVal sender As Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibosEdit.ButtonClick
             Try
-                Me.FolderBrowserDialog1.ShowDialog()
-                If Not String.IsNullOrEmpty(Me.FolderBrowserDialog1.SelectedPath) Then
+                If Me.FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(Me.FolderBrowserDialog1.SelectedPath) Then
                     Dim s As DevExpress.XtraEditors.ButtonEdit
                     s = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
                     s.Text = Me.FolderBrowserDialog1.SelectedPath
