@@ -424,8 +424,7 @@ Partial Public NotInheritable Class InvoiceImportForm
     Private Sub OnBrowseFolderAltClick(ByVal sender As Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
 
         Try
-            brdBrowserDirectory.ShowDialog()
-            If Not String.IsNullOrEmpty(brdBrowserDirectory.SelectedPath) Then
+            If brdBrowserDirectory.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(brdBrowserDirectory.SelectedPath) Then
                 DirectCast(sender, DevExpress.XtraEditors.ButtonEdit).Text = brdBrowserDirectory.SelectedPath
             End If
         Catch ex As Exception
