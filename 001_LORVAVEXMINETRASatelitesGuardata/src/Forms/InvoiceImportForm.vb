@@ -297,9 +297,7 @@ Public Class InvoiceImportForm
     ''' </summary>
     Private Sub ImportXmlPathButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportProcesedPathButtonEdit.ButtonClick, ImportXmlPathButtonEdit.ButtonClick, ImportErrorPathButtonEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-
-            If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 Dim oButonEdit As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
                 oButonEdit.Text = FolderBrowserDialog1.SelectedPath
             End If
@@ -1057,9 +1055,7 @@ Public Class InvoiceImportForm
 
     Private Sub ImportXMLRecibidasEdit_ButtonClick(sender As System.Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibidasEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-
-            If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 Dim oButonEdit As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
                 oButonEdit.Text = FolderBrowserDialog1.SelectedPath
             End If
@@ -1071,9 +1067,7 @@ Public Class InvoiceImportForm
 
     Private Sub ImportXMLRecibosEdit_ButtonClick(sender As System.Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibosEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-
-            If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 Dim oButonEdit As DevExpress.XtraEditors.ButtonEdit = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
                 oButonEdit.Text = FolderBrowserDialog1.SelectedPath
             End If
