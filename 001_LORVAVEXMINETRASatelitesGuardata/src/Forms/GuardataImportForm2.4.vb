@@ -384,7 +384,7 @@ Partial Public Class GuardataImportForm2
         Finally
             ' Lets the grid repaint between rows during a long import.
             Application.DoEvents()
-            ValidateFiles1GridView.FocusedRowHandle = Counter - 2
+            ValidateFiles1GridView.FocusedRowHandle = Counter - 1
             BitacoraBAL.Save(BitacoraInfo)
         End Try
 
