@@ -614,8 +614,6 @@ Public Class InvoiceImportForm
         Dim cr As String = ""
 
         Try
-            ' A failure reading the company list is ignored. Both strings stay empty and the
-            ' record goes to the current database.
             comconcoll = comconBal.GetEntityObjects()
             For Each item As CLS_CompConInfo In comconcoll
                 If item.RFC = Row("RFCEmisor") Then
@@ -627,26 +625,29 @@ Public Class InvoiceImportForm
                 End If
             Next
         Catch ex As Exception
+            Throw
         End Try
 
         If ce = "" AndAlso cr = "" Then
             Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
         End If
 
-        If ce <> "" Then
-            ' SystemConnectionString is process-wide. Import calls Application.DoEvents, so any
-            ' handler run meanwhile sees the switched connection until it is restored at the end.
-            PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = ce
-            Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
-        End If
+        Try
+            If ce <> "" Then
+                ' SystemConnectionString is process-wide. Import calls Application.DoEvents, so any
+                ' handler run meanwhile sees the switched connection until it is restored at the end.
+                PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = ce
+                Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
+            End If
 
-        If cr <> "" Then
-            PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = cr
-            Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
-        End If
-
-        ' Restores the connection that was active on entry.
-        PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = conne
+            If cr <> "" Then
+                PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = cr
+                Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
+            End If
+        Finally
+            ' Restores the connection that was active on entry, even when an import fails.
+            PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = conne
+        End Try
     End Sub
 
     Private Sub Import(Row As DataRow, Counter As Integer, BitacoraInfo As CLS_BitacoraInfo, ProcessedPath As String, ErrorPath As String)
