@@ -513,8 +513,6 @@ Public Class ImportInvoicesForm
         Dim StringConEmisor As String = ""
         Dim StringConReceptor As String = ""
         Try
-            ' If the company list cannot be read, both strings stay empty and the record is
-            ' imported into the current database.
             lstComCon = comConBAL.GetEntityObjects()
             For Each comConI As CLS_CompConInfo In lstComCon
                 If comConI.RFC = Row("RFCEmisor") Then
@@ -525,7 +523,7 @@ Public Class ImportInvoicesForm
                 End If
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
         ' If neither RFC has its own company connection, the record goes to the current database.
@@ -534,17 +532,20 @@ Public Class ImportInvoicesForm
         If StringConEmisor = "" AndAlso StringConReceptor = "" Then
             Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
         End If
-        If StringConEmisor <> "" Then
-            ' The connection string is shared state. It is switched before each Import and put
-            ' back below to the value read on entry.
-            CONFIG.SystemConnectionString = StringConEmisor
-            Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
-        End If
-        If StringConReceptor <> "" Then
-            CONFIG.SystemConnectionString = StringConReceptor
-            Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
-        End If
-        CONFIG.SystemConnectionString = SystemConnectionString
+        Try
+            If StringConEmisor <> "" Then
+                ' The connection string is shared state. It is switched before each Import and put
+                ' back below to the value read on entry, even when an import fails.
+                CONFIG.SystemConnectionString = StringConEmisor
+                Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
+            End If
+            If StringConReceptor <> "" Then
+                CONFIG.SystemConnectionString = StringConReceptor
+                Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
+            End If
+        Finally
+            CONFIG.SystemConnectionString = SystemConnectionString
+        End Try
     End Sub
 
     ''' <summary>
