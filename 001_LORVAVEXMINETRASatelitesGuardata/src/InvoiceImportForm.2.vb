@@ -217,7 +217,7 @@ Partial Public NotInheritable Class InvoiceImportForm
         '
         Me.btnExportarFiltro.Caption = StringLookup.a(1663649667)
         Me.btnExportarFiltro.Id = 13
-        Me.btnExportarFiltro.ImageOptions.LargeImageIndex = 6
+        Me.btnExportarFiltro.ImageOptions.LargeImageIndex = 5
         Me.btnExportarFiltro.Name = "btnExportarFiltro"
         '
         'RibbonPageGroup2
