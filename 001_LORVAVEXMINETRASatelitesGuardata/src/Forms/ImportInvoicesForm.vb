@@ -196,22 +196,33 @@ Public Class ImportInvoicesForm
     ''' shown.
     ''' </summary>
     Private Sub SearchBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles SearchBarButtonItem.ItemClick
-        If Not String.IsNullOrEmpty(ImportXmlPathButtonEdit.Text) Then
-            If Directory.Exists(ImportXmlPathButtonEdit.Text) Then
-                GetDirectoryFiles(ImportXmlPathButtonEdit.Text, True)
-            End If
-        End If
-        ' A folder equal to one already scanned is skipped so the same files are not imported
-        ' twice. The comparison is on the exact text.
-        If Not String.IsNullOrEmpty(ImportXMLRecibidasEdit.Text) AndAlso ImportXMLRecibidasEdit.Text <> ImportXmlPathButtonEdit.Text Then
-            If Directory.Exists(ImportXMLRecibidasEdit.Text) Then
-                GetDirectoryFiles(ImportXMLRecibidasEdit.Text, True)
-            End If
-        End If
-        If Not String.IsNullOrEmpty(ImportXMLRecibosEdit.Text) AndAlso ImportXMLRecibosEdit.Text <> ImportXmlPathButtonEdit.Text AndAlso ImportXMLRecibosEdit.Text <> ImportXMLRecibidasEdit.Text Then
-            If Directory.Exists(ImportXMLRecibosEdit.Text) Then
-                GetDirectoryFiles(ImportXMLRecibosEdit.Text, True)
-            End If
+        If bEnableEvents Then
+            bEnableEvents = False
+            Cursor = Cursors.WaitCursor
+            Try
+                If Not String.IsNullOrEmpty(ImportXmlPathButtonEdit.Text) Then
+                    If Directory.Exists(ImportXmlPathButtonEdit.Text) Then
+                        GetDirectoryFiles(ImportXmlPathButtonEdit.Text, True)
+                    End If
+                End If
+                ' A folder equal to one already scanned is skipped so the same files are not imported
+                ' twice. The comparison is on the exact text.
+                If Not String.IsNullOrEmpty(ImportXMLRecibidasEdit.Text) AndAlso ImportXMLRecibidasEdit.Text <> ImportXmlPathButtonEdit.Text Then
+                    If Directory.Exists(ImportXMLRecibidasEdit.Text) Then
+                        GetDirectoryFiles(ImportXMLRecibidasEdit.Text, True)
+                    End If
+                End If
+                If Not String.IsNullOrEmpty(ImportXMLRecibosEdit.Text) AndAlso ImportXMLRecibosEdit.Text <> ImportXmlPathButtonEdit.Text AndAlso ImportXMLRecibosEdit.Text <> ImportXMLRecibidasEdit.Text Then
+                    If Directory.Exists(ImportXMLRecibosEdit.Text) Then
+                        GetDirectoryFiles(ImportXMLRecibosEdit.Text, True)
+                    End If
+                End If
+            Catch ex As Exception
+                MessageBox.Show(ex.Message + vbCrLf + ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Finally
+                bEnableEvents = True
+                Cursor = Cursors.Default
+            End Try
         End If
     End Sub
     Private Sub PreviewBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles PreviewBarButtonItem.ItemClick
