@@ -1042,14 +1042,12 @@ Public Class InvoiceImportForm
         Dim filePathProcessed As String = IO.Path.Combine(ProcessedPath, FileName)
         Dim filePathError As String = IO.Path.Combine(ErrorPath, FileName)
 
-        ' File.Move fails when the destination exists, so an earlier copy in the error folder is
-        ' deleted first.
-        If IO.File.Exists(filePathError) Then
-            IO.File.Delete(filePathError)
-        End If
-
-        ' Nothing is moved unless the file is in the processed month folder.
+        ' Nothing is moved unless the file is in the processed month folder. File.Move fails when
+        ' the destination exists, so an earlier copy in the error folder is deleted first.
         If IO.File.Exists(filePathProcessed) Then
+            If IO.File.Exists(filePathError) Then
+                IO.File.Delete(filePathError)
+            End If
             IO.File.Move(filePathProcessed, filePathError)
         End If
     End Sub
