@@ -159,7 +159,7 @@ Partial Public NotInheritable Class DataReportForm
     End Sub
 
     Private Sub ShowValueMessage(sender As Object, e As EventArgs)
-        MessageBox.Show(CStr(sender))
+        MessageBox.Show(sender.ToString())
     End Sub
 #End Region
 
