@@ -337,7 +337,13 @@ Partial Public NotInheritable Class DataReportForm
                                 ' The report receives the invoice's record ID as text, and reads
                                 ' data through the system connection string.
                                 parametros.Add(103, infoMaestra.ID.ToString())
-                                CLS_Report.LoadRPT(rutaRpt, parametros, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString).ExportToDisk(ExportFormatType.PortableDocFormat, archivoDestino)
+                                Dim documento = CLS_Report.LoadRPT(rutaRpt, parametros, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
+                                Try
+                                    documento.ExportToDisk(ExportFormatType.PortableDocFormat, archivoDestino)
+                                Finally
+                                    documento.Close()
+                                    documento.Dispose()
+                                End Try
                             End If
                         End If
                     End If
