@@ -114,8 +114,9 @@ Partial Public Class DiotReportForm
     Private Sub settingsBarButtonItem_ItemClick(sender As Object, e As ItemClickEventArgs) Handles settingsBarButtonItem.ItemClick
         Try
 
-            Dim frm = New DiotSettingsForm()
-            frm.ShowDialog()
+            Using frm As New DiotSettingsForm()
+                frm.ShowDialog()
+            End Using
             ' The configuration is reloaded after the dialog closes, so a changed CFDI origin
             ' applies to the next preview.
             GetConfig()
