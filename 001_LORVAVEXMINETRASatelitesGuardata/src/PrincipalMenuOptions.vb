@@ -1252,7 +1252,7 @@ Public NotInheritable Class PrincipalMenuOptions
             oFrm.a(useFlag)
             oFrm.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format(StringLookup.a(1663638059), ex.Message)), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(String.Format(StringLookup.a(1663638059), ex.Message), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -1261,7 +1261,7 @@ Public NotInheritable Class PrincipalMenuOptions
             Dim oFrm As New ConfigurationForm()
             oFrm.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format(StringLookup.a(1663638088), ex.Message)), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(String.Format(StringLookup.a(1663638088), ex.Message), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -1277,7 +1277,7 @@ Public NotInheritable Class PrincipalMenuOptions
             oFrm.a(CInt(Me.ParameterList(1)))
             oFrm.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format(StringLookup.a(1663638059), ex.Message)), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(String.Format(StringLookup.a(1663638059), ex.Message), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -1286,7 +1286,7 @@ Public NotInheritable Class PrincipalMenuOptions
             Dim oFrm As New ImportFailureForm()
             oFrm.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format(StringLookup.a(1663638229), ex.Message)), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(String.Format(StringLookup.a(1663638229), ex.Message), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -1376,7 +1376,7 @@ Public NotInheritable Class PrincipalMenuOptions
                 oFrm.Dispose()
             End Try
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format(StringLookup.a(1663636504), ex.Message)), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(String.Format(StringLookup.a(1663636504), ex.Message), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -1385,7 +1385,7 @@ Public NotInheritable Class PrincipalMenuOptions
             Dim oFrm As New FbForm()
             oFrm.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format(StringLookup.a(1663638088), ex.Message)), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(String.Format(StringLookup.a(1663638088), ex.Message), StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
