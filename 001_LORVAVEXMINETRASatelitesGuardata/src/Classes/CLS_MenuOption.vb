@@ -296,7 +296,11 @@ Public Class CLS_MenuOption
                 Case "GIWU"
                     PerformCatalogoImportVirtual()
                 Case "GIWV"
-                    PerforImport_FenreVik(ParameterList(0))
+                    If ParameterList.Count > 0 Then
+                        PerforImport_FenreVik(ParameterList(0))
+                    Else
+                        PerformListaConexionesFenreVik()
+                    End If
                 Case "GJ"
                     PerformReport("GetVentasCliente80-20_Guardata")
                 Case "GJA"
@@ -316,13 +320,12 @@ Public Class CLS_MenuOption
                 Case "EXPORTLINEAL"
                     Dim DocumentoInicio As String = ""
                     Dim DocumentoFin As String = ""
-                    If Me.ParameterList IsNot Nothing Then
+                    If Me.ParameterList IsNot Nothing AndAlso Me.ParameterList.Count > 0 Then
                         If Me.ParameterList.Count > 0 Then
                             DocumentoInicio = Me.ParameterList(0)
                         End If
                         ' Last is the final parameter, so with a single parameter the same value
-                        ' is passed as both arguments. An empty list makes Last throw into the
-                        ' handler at the end.
+                        ' is passed as both arguments. An empty list shows the message below.
                         DocumentoFin = Me.ParameterList.Last
                         Me.ExportLineal(DocumentoInicio, DocumentoFin)
                     Else
@@ -428,6 +431,7 @@ Public Class CLS_MenuOption
     Private namedPipeClientStream As NamedPipeClientStream
     Private Const Server As String = "ConnectionServer"
     Private Sub ChkAuto()
+        Dim exitCode As Integer = 0
         Try
             namedPipeClientStream = New NamedPipeClientStream(Server)
             Dim objDB As New CLS_Guardata()
@@ -438,14 +442,15 @@ Public Class CLS_MenuOption
             AddHandler objDB.ProgressPercent, AddressOf ProgressPerce
             objDB.ExecuteAssemblyBookStructure()
         Catch ex As Exception
-            ' If Connect itself failed, this write throws as well, and the Finally still ends the
-            ' process.
-            SendMessage($"[ERROR]:{ex.Message}")
+            ' The error goes to the pipe only when Connect succeeded; the exit code tells it too.
+            exitCode = 1
+            If namedPipeClientStream IsNot Nothing AndAlso namedPipeClientStream.IsConnected Then
+                SendMessage($"[ERROR]:{ex.Message}")
+            End If
         Finally
-            ' Exit runs in Finally, so the process ends with exit code 0 in every case: when the
-            ' structure check succeeds, when it fails, and when the pipe never connected. The only
-            ' error signal is the "[ERROR]:" message on the pipe.
-            Environment.Exit(0)
+            ' Exit runs in Finally, so the process ends with exit code 0 when the structure check
+            ' succeeds and 1 when it fails, whether or not the pipe connected.
+            Environment.Exit(exitCode)
         End Try
     End Sub
 
@@ -655,7 +660,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objBitacoraInfo)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
 
     Private Sub PerformeClientSubset()
@@ -670,7 +675,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
 
     Private Sub PerformeSupplierSubset()
@@ -685,7 +690,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
 
     Private Sub PerformeProductSubset()
@@ -700,7 +705,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
     Private Sub PerformeProductSupplierSubset()
 
@@ -714,7 +719,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
 
     Private Sub PerformeTrabajadorSubset()
@@ -729,7 +734,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
 
     Private Sub PerformeTrabajadorProductSubset()
@@ -744,7 +749,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
 
     Private Sub PerformFormatosDeImpresion()
@@ -1018,7 +1023,7 @@ Public Class CLS_MenuOption
                 frmGuardata.ShowDialog()
             End Using
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("PerformParamGuardata: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
     End Sub
@@ -1313,7 +1318,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
     Private Sub PerformePagosClientesSubset()
         Dim objRecepcionPagosBAL As New CLS_RecepcionPagosBAL
@@ -1326,7 +1331,7 @@ Public Class CLS_MenuOption
 
         Dim frm As New xEBC560013(objSubset)
         frm.AllowEditLayout = True
-        frm.ShowDialog()
+        PerformForm(frm)
     End Sub
 
     Private Sub PerformeGenerarTXTNomina()
@@ -1437,7 +1442,7 @@ Public Class CLS_MenuOption
             Dim mantenimiento As New DatabaseImportConfigForm
             mantenimiento.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format("PerformServerConfig: {0}", ex.Message)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("PerformServerConfig: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -1462,7 +1467,7 @@ Public Class CLS_MenuOption
             importacion.ShowDialog()
 
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format("PerformBDtoBDImport: {0}", ex.Message)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("PerformBDtoBDImport: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -1472,7 +1477,7 @@ Public Class CLS_MenuOption
             Dim mantenimiento As New DbImportConfigForm
             mantenimiento.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format("PerformServerConfigXml: {0}", ex.Message)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("PerformServerConfigXml: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -1498,7 +1503,7 @@ Public Class CLS_MenuOption
             importacion.ShowDialog()
 
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format("PerformBDtoBDImport: {0}", ex.Message)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("PerformBDtoBDImport: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -1507,7 +1512,7 @@ Public Class CLS_MenuOption
             Dim mantenimiento As New ImportErrorsForm
             mantenimiento.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format("PerformImportFail: {0}", ex.Message)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("PerformImportFail: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -1610,7 +1615,7 @@ Public Class CLS_MenuOption
                 frm.ShowDialog()
             End Using
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format("PerformImportScript: {0}", ex.Message)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("PerformImportScript: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
@@ -1619,7 +1624,7 @@ Public Class CLS_MenuOption
             Dim mantenimiento As New MultiCompanyConfigForm
             mantenimiento.ShowDialog()
         Catch ex As Exception
-            MessageBox.Show(String.Format(String.Format("PerformServerConfigXml: {0}", ex.Message)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(String.Format("PerformServerConfigXml: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
     Private Sub performExportarXML(ByVal UUID As String)
