@@ -408,10 +408,8 @@ namespace AuditaNET.Classes
                     }
                     break;
                 case "VERFACTURA":
-                    if (m_ParameterList != null && m_ParameterList.Count > 0)
+                    if (m_ParameterList != null && m_ParameterList.Count > 1)
                     {
-                        // Index 1 is converted to an integer even though the guard only ensures
-                        // one entry. For example, ["ABC"] throws on index 1.
                         VerFacturas(m_ParameterList[0].ToString(), Convert.ToInt32(m_ParameterList[1].ToString()));
                     }
                     break;
