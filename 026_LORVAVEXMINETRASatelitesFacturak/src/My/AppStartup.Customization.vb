@@ -41,7 +41,7 @@ Partial Class MyApplication
 
             If [GLOBAL].gUsuario Is Nothing OrElse [GLOBAL].gUsuario.Login.Trim() = String.Empty Then
                 If args.CommandLine.Count > 0 Then
-                    If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(args.CommandLine(0), args.CommandLine(1)) Then
+                    If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(args.CommandLine(0), If(args.CommandLine.Count > 1, args.CommandLine(1), String.Empty)) Then
                         [GLOBAL].gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(args.CommandLine(0))
                     Else
                         MessageBox.Show("Usuario o contraseña incorrectos.", "Aplicación no disponible", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
