@@ -79,7 +79,7 @@ Namespace My
 					' Arguments are: 0 login, 1 password, 2 option code, 3 and later option
 					' parameters. The command line is read only when no user is signed in yet.
 					If e.CommandLine.Count > 0 Then
-						If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
+						If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), If(e.CommandLine.Count > 1, e.CommandLine(1), String.Empty)) Then
 							gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
 						Else
 							' End stops the process at once, so an unknown user never reaches the
