@@ -38,7 +38,7 @@ Namespace My
                 AppActions.LoadDataFromApp()
                 If (gUsuario Is Nothing OrElse gUsuario.Login.Trim() = String.Empty) AndAlso e.CommandLine.Count > 0 Then
 
-                    If CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
+                    If CLS_USUARIO.ExistUsuario_(e.CommandLine(0), If(e.CommandLine.Count > 1, e.CommandLine(1), String.Empty)) Then
                         gUsuario = CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
                     Else
                         MessageBox.Show("El Usuario y/o Contraseña Incorrecto, Favor de Verificar ", "Error de Acceso", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
