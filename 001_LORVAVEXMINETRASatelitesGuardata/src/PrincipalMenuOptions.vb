@@ -1111,14 +1111,19 @@ Public NotInheritable Class PrincipalMenuOptions
                         Else
                             oReport = reportBal.GetReport(StringLookup.a(1663638742))
                         End If
-                        maestraBal.GetEntityObjectsByUUID(uuids(position))
                         Dim fileName As String = String.Format(StringLookup.a(1663637571), maestraBal.GetMaestraOutputFileName(oMaestra, nameFormat))
                         Dim filePath As String = Path.Combine(targetDir, fileName)
                         If oReport IsNot Nothing AndAlso oReport.Id > 0 Then
                             Dim rptPath As String = reportBal.GetRPTFilePath(Path.Combine(Application.StartupPath, StringLookup.a(1663637617)), oReport.Id)
                             reportParameters = New Hashtable()
                             reportParameters.Add(StringLookup.a(1663637611), oMaestra.ID.ToString())
-                            LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptPath, reportParameters, [GLOBAL].CONFIG.SystemConnectionString).ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, filePath)
+                            Dim rptDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptPath, reportParameters, [GLOBAL].CONFIG.SystemConnectionString)
+                            Try
+                                rptDoc.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, filePath)
+                            Finally
+                                rptDoc.Close()
+                                rptDoc.Dispose()
+                            End Try
                         End If
                     Next
                     MessageBox.Show(StringLookup.a(1663637660) & targetDir, StringLookup.a(1663639520), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
