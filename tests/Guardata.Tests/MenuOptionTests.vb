@@ -93,6 +93,14 @@ Public Class MenuOptionTests
     End Sub
 
     <Fact>
+    Public Sub The_vouchers_report_option_without_its_satellite_asks_for_it()
+        Using Closer As New DialogCloser()
+            Run("GBE")
+            Assert.Contains("No se recibieron todos los parámetros necesarios", Closer.Texts)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub The_main_windows_general_settings_button_opens_the_general_settings()
         Using Window As New RibbonMainForm(), Closer As New DialogCloser()
             Dim Handler As MethodInfo = GetType(RibbonMainForm).GetMethod("ConfiguracionGeneralBarButtonItem_ItemClick", BindingFlags.NonPublic Or BindingFlags.Instance)
