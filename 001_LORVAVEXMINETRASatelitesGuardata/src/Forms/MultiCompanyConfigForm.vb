@@ -121,6 +121,7 @@ Public Class MultiCompanyConfigForm
             ' RazonSocial takes the lookup's display text, which is the project's
             ' ConfigurationName.
             listasource.Add(New CLS_gConfigMultiempresa_Info With {.RFC = RFCTextEdit.Text, .IdProject = IdProjectLookUpEdit.EditValue, .RazonSocial = IdProjectLookUpEdit.Text})
+            ProjectsGridControl.RefreshDataSource()
             DisableControls()
         Catch ex As Exception
             MessageBox.Show("OkSimpleButton_Click:" & ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -176,6 +177,7 @@ Public Class MultiCompanyConfigForm
             ' Cancelling keeps focus in the RFC editor until the text is valid. Empty text passes
             ' here, and the OK button rejects it instead.
             e.Cancel = True
+            MessageBox.Show(validation, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
     End Sub
