@@ -109,6 +109,17 @@ Public Class MenuOptionTests
         End Using
     End Sub
 
+    ''' <summary>The general settings' folder button, its folder dialog cancelled: the folder set before stays.</summary>
+    <Fact>
+    Public Sub Cancelling_the_folder_dialog_keeps_the_general_settings_folder()
+        Using Window As New Forms.GeneralSettingsForm(), Closer As New DialogCloser()
+            Dim Folder As DevExpress.XtraEditors.ButtonEdit = CType(Window.Controls.Find("ImportErrorPathButtonEdit", True).Single(), DevExpress.XtraEditors.ButtonEdit)
+            Folder.Text = "C:\Guardata\Errores"
+            GetType(Forms.GeneralSettingsForm).GetMethod("ImportErrorPathButtonEdit_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Folder, Nothing})
+            Assert.Equal("C:\Guardata\Errores", Folder.Text)
+        End Using
+    End Sub
+
     ''' <summary>GAK's window and its year search, pressed as the window opens it on this year: the year's documents of the master book.</summary>
     <Fact>
     Public Sub The_annual_summary_option_opens_its_chart_window_on_the_years_documents()
