@@ -137,7 +137,7 @@ Partial Public NotInheritable Class CancellationForm
                 ' and attached. Keep that order so the object is set up under the current project.
                 For Each ObjProjectConfig As CancelacionConfigProjectsConfig In _cancelConfig.ProjectsConfig
 
-                    ActivateProject(ObjProjectConfig.ProjectId)
+                    If Not ActivateProject(ObjProjectConfig.ProjectId) AndAlso CStr(ObjProjectConfig.ProjectId) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Continue For
                     SetCurrentProjectId(CStr(ObjProjectConfig.ProjectId))
 
                     If GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
@@ -301,7 +301,7 @@ Partial Public NotInheritable Class CancellationForm
                     If GetCancelationType() = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente AndAlso Not asociacionUUIDporRFC.ContainsKey(proyecto.RFC) Then
                         Continue For
                     End If
-                    ActivateProject(proyecto.ProjectId)
+                    If Not ActivateProject(proyecto.ProjectId) AndAlso CStr(proyecto.ProjectId) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Continue For
                     SetCurrentProjectId(CStr(proyecto.ProjectId))
                     Dim objBal As New CLS_CancelacionCFDI()
                     AttachInterfaces(objBal)
@@ -372,6 +372,7 @@ Partial Public NotInheritable Class CancellationForm
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()
                 End If
+                xwaitSplashManager.Dispose()
 
                 SetProgramMessage(String.Empty)
                 Cursor = Cursors.Default
@@ -456,6 +457,7 @@ Partial Public NotInheritable Class CancellationForm
                 If xwaitSplashManager.IsSplashFormVisible Then
                     xwaitSplashManager.CloseWaitForm()
                 End If
+                xwaitSplashManager.Dispose()
 
                 SetProgramMessage(String.Empty)
                 bEnableEvents = True
