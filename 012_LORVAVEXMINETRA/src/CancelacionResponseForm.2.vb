@@ -105,7 +105,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 RBI_ItemSaveAll.Visible = Me.TipoCancelacion <> CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente
 
                 For Each c As CancelacionConfigProjectsConfig In Me._cancelConfig.ProjectsConfig
-                    Me.ActivateProject(c.ProjectId)
+                    If Not Me.ActivateProject(c.ProjectId) AndAlso CStr(c.ProjectId) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Continue For
                     If Me.TipoCancelacion = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor Then
                         Dim ACFCBAL As New CLS_CancelacionCFDI
                         Me.InitializeInvoiceFunctions(ACFCBAL)
@@ -279,7 +279,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                 ' Each project is activated before its business object is built and initialised,
                 ' so each query runs against that project.
                 For Each c As CancelacionConfigProjectsConfig In Me._cancelConfig.ProjectsConfig
-                    Me.ActivateProject(c.ProjectId)
+                    If Not Me.ActivateProject(c.ProjectId) AndAlso CStr(c.ProjectId) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Continue For
 
                     CancBll = New CLS_CancelacionCFDI
                     Me.InitializeInvoiceFunctions(CancBll)
