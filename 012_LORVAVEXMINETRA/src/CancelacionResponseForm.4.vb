@@ -194,8 +194,9 @@ Partial Public NotInheritable Class CancelacionResponseForm
             For Each itemEmpresa As CancelacionConfigProjectsConfig In _cancelConfig.ProjectsConfig
                 ' ActivateProject rewrites the global CONFIG connection strings, so the BAL must
                 ' be created after it in order to query this company. When the loop ends, CONFIG
-                ' still points at the last company in the list.
-                Me.ActivateProject(itemEmpresa.ProjectId)
+                ' still points at the last company in the list. A failed switch to a company
+                ' other than the one already loaded skips that company.
+                If Not Me.ActivateProject(itemEmpresa.ProjectId) AndAlso CStr(itemEmpresa.ProjectId) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Continue For
                 Dim oFacturasCancelacionBAL = New CLS_FacturasCancelacion_BAL
                 Dim tblInfoCancelacion As DataTable = Nothing
                 ' With no grouped selection, pending cancellations are loaded for the module.
