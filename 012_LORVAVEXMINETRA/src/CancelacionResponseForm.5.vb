@@ -33,7 +33,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
                     bookBal.ConnectionString = connectionString
 
-                    Dim existNomina = bookBal.ChkifBookExists("2022")
+                    Dim existNomina = bookBal.ChkifBookExists("gMaestra")
                     Dim v2022 = bookBal.ChkifBookExists("2022")
 
                     For Each uuid In lst
