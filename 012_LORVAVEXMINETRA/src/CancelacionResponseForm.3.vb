@@ -94,6 +94,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             ' Catch may already have closed the wait form. The visibility check keeps a second
             ' close from running when nothing is shown.
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
 
             Me.SetProgramMessage(String.Empty)
             Me.Cursor = Cursors.Default
@@ -166,6 +167,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             MessageBox.Show(String.Format(I.AppResMsg.GetString("msgErrorInesperado"), ex.Message), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
 
             Me.SetProgramMessage(String.Empty)
             Me.Cursor = Cursors.Default
@@ -321,6 +323,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
             Me.SetProgramMessage(String.Empty)
             Me.Cursor = Cursors.Default
             bEnableEvents = True
@@ -452,6 +455,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
             MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
             Me.SetProgramMessage(String.Empty)
             Me.Cursor = Cursors.Default
             bEnableEvents = True
