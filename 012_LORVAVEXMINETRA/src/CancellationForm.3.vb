@@ -110,6 +110,7 @@ Partial Public NotInheritable Class CancellationForm
             MessageBox.Show(String.Format("Error al consultar el XML.: {0}", ex.Message), StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
             MyBase.SetProgramMessage(String.Empty)
             Cursor = Cursors.Default
             bEnableEvents = True
@@ -181,6 +182,7 @@ Partial Public NotInheritable Class CancellationForm
             MessageBox.Show(String.Format("Error al consultar el acuse.: {0}", ex.Message), StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
             MyBase.SetProgramMessage(String.Empty)
             Cursor = Cursors.Default
             bEnableEvents = True
@@ -330,6 +332,7 @@ Partial Public NotInheritable Class CancellationForm
             MessageBox.Show(exc.Message, StringsCancelaNETWinExe.WMBanner, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
             MyBase.SetProgramMessage(String.Empty)
             Cursor = Cursors.Default
             bEnableEvents = True
@@ -459,6 +462,7 @@ Partial Public NotInheritable Class CancellationForm
             ' This always runs, including after each early Exit Sub, so the wait form, the status
             ' message, the cursor and bEnableEvents are all restored.
             If oSplash.IsSplashFormVisible Then oSplash.CloseWaitForm()
+            oSplash.Dispose()
             MyBase.SetProgramMessage(String.Empty)
             Cursor = Cursors.Default
             bEnableEvents = True
