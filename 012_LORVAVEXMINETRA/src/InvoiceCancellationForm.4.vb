@@ -414,6 +414,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
             Exit Sub
         Finally
             If lSsManager.IsSplashFormVisible Then lSsManager.CloseWaitForm()
+            lSsManager.Dispose()
             SetProgramMessage(String.Empty)
             Cursor = Cursors.Default
         End Try
