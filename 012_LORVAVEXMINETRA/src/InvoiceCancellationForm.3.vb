@@ -280,7 +280,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
             ObjBusBook.ConnectionString = ConnStringProject
 
-            blIsPayBook = ObjBusBook.ChkifBookExists(V33.SATBOOK)
+            blIsPayBook = ObjBusBook.ChkifBookExists("gMaestra")
 
             blIsSatBook = ObjBusBook.ChkifBookExists(V33.SATBOOK)
 
