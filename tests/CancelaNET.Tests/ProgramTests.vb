@@ -66,6 +66,38 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub The_issued_invoices_window_lists_nothing_again_for_a_project_it_cannot_open()
+        Using StandIn As New SqlServerStandIn(), Licence As New LicenseServiceStandIn()
+            Try
+                CancellationTests.CheckProject(StandIn)
+                CancellationTests.Install()
+                Dim SystemDb As String = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, registeredCode, registeredName) VALUES (1, 1, 'AAA010101AAA', 'Empresa')", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName)), SystemDb)
+                LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("UPDATE [{0}] SET CFDIEnProduccion = 1", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName("eFact_GralConfig")), SystemDb)
+                Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_FacturasCancelacion_BAL().Save(New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info With {
+                    .Tipo = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente,
+                    .UUID = Guid.NewGuid().ToString(), .RFCEmisor = "AAA010101AAA", .RFCReceptor = "XAXX010101000", .Total = 116, .FechaSolicitud = Now.AddDays(-2),
+                    .EstatusCancelacion = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso})
+                ' Its settings name a second company too, whose project stands nowhere.
+                Dim Config As New LORVAVEX.MINETRA.Satelites.CancelaNET.EntityObjects.CLS_CancelacionConfig_Info()
+                Config.ProjectsConfig.Add(New LORVAVEX.MINETRA.Satelites.CancelaNET.EntityObjects.CancelacionConfigProjectsConfig With {.RFC = "AAA010101AAA", .ProjectId = 1})
+                Config.ProjectsConfig.Add(New LORVAVEX.MINETRA.Satelites.CancelaNET.EntityObjects.CancelacionConfigProjectsConfig With {.RFC = "BBB010101BBB", .ProjectId = 2})
+                Config.SaveToFile("1\CancelaNET.xml")
+                Using Closer As New DialogCloser(), Window As New LORVAVEX.MINETRA.InvoiceCancellationForm()
+                    Window.SetCancelationType(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente)
+                    Window.Show()
+                    Assert.Empty(Closer.Texts)
+                    Assert.Single(DirectCast(FindGrid(Window).DataSource, DataTable).Rows)
+                End Using
+            Finally
+                File.Delete(LORVAVEX.MINETRA.Satelites.CancelaNET.EntityObjects.Config.PhysicalPath_TemporalPath & "1\CancelaNET.xml")
+                LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
+                LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub The_requests_window_answers_a_pending_request_and_mails_its_summary()
         Using Mail As New SmtpReceiver(), StandIn As New SqlServerStandIn(), Licence As New LicenseServiceStandIn()
             Try
