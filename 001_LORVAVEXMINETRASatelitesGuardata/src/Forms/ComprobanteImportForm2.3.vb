@@ -511,6 +511,7 @@ Partial Public Class ComprobanteImportForm2
                                   processedPath As String,
                                   errorPath As String)
 
+        Dim originalConnection As String = CONFIG.SystemConnectionString
         Try
 
             Dim m_CompConBAL As New CLS_ComConBAL
@@ -518,8 +519,7 @@ Partial Public Class ComprobanteImportForm2
             Dim connProcnasa As String = ""
             Dim connMinetra As String = ""
 
-            ' A failure while loading the configuration leaves both connections empty, so the row
-            ' falls through to the no-match import below.
+            ' A failure while loading the configuration stops the row; it is not imported.
             Try
                 m_ComprobanteConfigInfo = m_CompConBAL.GetEntityObjects()
 
@@ -533,14 +533,13 @@ Partial Public Class ComprobanteImportForm2
                 Next
 
             Catch ex As Exception
-
+                Throw
             End Try
 
             ' When neither RFC matches a configured company, the row is imported once with
             ' whatever connection is already current. When both issuer and receiver match, the
             ' same row is imported twice, once into each company's database.
-            ' CONFIG.SystemConnectionString keeps the last company's connection after this method
-            ' returns.
+            ' CONFIG.SystemConnectionString is put back to its value on entry before returning.
             If connProcnasa = "" AndAlso connMinetra = "" Then Import(row, counter, BitacoraInfo, processedPath, errorPath)
             If connProcnasa <> "" Then
                 CONFIG.SystemConnectionString = connProcnasa
@@ -554,7 +553,7 @@ Partial Public Class ComprobanteImportForm2
         Catch ex As Exception
 
         Finally
-
+            CONFIG.SystemConnectionString = originalConnection
         End Try
 
     End Sub
