@@ -784,25 +784,28 @@ Public Class xSYSALIX110112
 
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
         ' The default connection is used only when neither RFC has its own connection. If both
-        ' match, the row is imported once into each database, and the status is written back once
-        ' per import.
+        ' match different databases, the row is imported once into each database, and the status
+        ' is written back once per import.
         If ConnRFCEmisor = "" And ConnRFCReceptor = "" Then
             Import(Row, Counter)
         End If
 
-        If ConnRFCEmisor <> "" Then
-            PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = ConnRFCEmisor
-            Import(Row, Counter)
-        End If
-        If ConnRFCReceptor <> "" Then
-            PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = ConnRFCReceptor
-            Import(Row, Counter)
-        End If
-        PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = conexionOriginal
+        Try
+            If ConnRFCEmisor <> "" Then
+                PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = ConnRFCEmisor
+                Import(Row, Counter)
+            End If
+            If ConnRFCReceptor <> "" AndAlso ConnRFCReceptor <> ConnRFCEmisor Then
+                PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = ConnRFCReceptor
+                Import(Row, Counter)
+            End If
+        Finally
+            PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = conexionOriginal
+        End Try
     End Sub
 
     Private Sub Import(ByVal Row As DataRow, ByVal Counter As Integer)
