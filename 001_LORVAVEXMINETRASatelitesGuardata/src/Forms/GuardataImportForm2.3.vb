@@ -261,7 +261,7 @@ Partial Public Class GuardataImportForm2
         End Try
         ' Import runs once per matching company: with the default connection when neither tax ID
         ' matches, and twice (issuer's database, then receiver's) when both match registered
-        ' companies.
+        ' companies in different databases.
         If RFCConexion = "" AndAlso ReceptorConexion = "" Then
             Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
         End If
@@ -270,7 +270,7 @@ Partial Public Class GuardataImportForm2
                 CONFIG.SystemConnectionString = RFCConexion
                 Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
             End If
-            If ReceptorConexion <> "" Then
+            If ReceptorConexion <> "" AndAlso ReceptorConexion <> RFCConexion Then
                 CONFIG.SystemConnectionString = ReceptorConexion
                 Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath, AddendanumOrden, ValesDeDespensa)
             End If
