@@ -538,8 +538,8 @@ Public Class ImportInvoicesForm
         End Try
 
         ' If neither RFC has its own company connection, the record goes to the current database.
-        ' If the issuer and the receiver both match, the record is imported twice, once into each
-        ' database.
+        ' If the issuer and the receiver both match different databases, the record is imported
+        ' twice, once into each database.
         If StringConEmisor = "" AndAlso StringConReceptor = "" Then
             Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
         End If
@@ -550,7 +550,7 @@ Public Class ImportInvoicesForm
                 CONFIG.SystemConnectionString = StringConEmisor
                 Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
             End If
-            If StringConReceptor <> "" Then
+            If StringConReceptor <> "" AndAlso StringConReceptor <> StringConEmisor Then
                 CONFIG.SystemConnectionString = StringConReceptor
                 Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
             End If
