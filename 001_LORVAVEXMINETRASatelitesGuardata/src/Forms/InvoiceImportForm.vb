@@ -640,7 +640,7 @@ Public Class InvoiceImportForm
                 Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
             End If
 
-            If cr <> "" Then
+            If cr <> "" AndAlso cr <> ce Then
                 PROCNASA.[GLOBAL].CONFIG.SystemConnectionString = cr
                 Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)
             End If
