@@ -151,13 +151,12 @@ Partial Public NotInheritable Class AutoImportForm
             Dim companies As New List(Of EntityObjects.CLS_CompConInfo)
             firstConnection = String.Empty
             secondConnection = String.Empty
-            ' A failure while loading companies is swallowed, leaving both connections empty, so
-            ' the row is imported into the current connection.
+            ' A failure while loading companies stops the row; it is not imported.
             Try
                 companies = ls_ComConBAL.GetEntityObjects()
 
-                ' If both RFC columns match companies, the same row is imported twice, once into
-                ' each database.
+                ' If both RFC columns match companies in different databases, the same row is
+                ' imported twice, once into each database.
                 For Each items In companies
                     If items.RFC = inDataRow("RFC_COLUMNA_1") Then
                         firstConnection = items.Conn
@@ -168,6 +167,7 @@ Partial Public NotInheritable Class AutoImportForm
                     End If
                 Next
             Catch
+                Throw
             End Try
 
             ' No matching company means the row goes to whatever connection is already active.
@@ -180,7 +180,7 @@ Partial Public NotInheritable Class AutoImportForm
                 LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = firstConnection
                 ImportRow(inDataRow, inRow, inConfiguracion, inProcesedPath, inErrorPath)
             End If
-            If secondConnection <> String.Empty Then
+            If secondConnection <> String.Empty AndAlso secondConnection <> firstConnection Then
                 LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = secondConnection
                 ImportRow(inDataRow, inRow, inConfiguracion, inProcesedPath, inErrorPath)
             End If
