@@ -215,17 +215,15 @@ Namespace Forms
                                     Dim gTrasladosInfo_List As List(Of CLS_gTrasladosInfo)
                                     Dim gRetencionesInfo_List As List(Of CLS_gRetencionesInfo)
                                     Dim gPagos_List As List(Of Facturak.EntityObjects.Complementos.CLS_Pago)
-                                    ' Taxes are chosen by "3.2" while the file was loaded by
-                                    ' "3.3". A version that is neither reads taxes from the empty
-                                    ' 3.3 object and reaches neither build branch below, so no
-                                    ' master or voucher rows are built for it.
-                                    gTrasladosInfo_List = If(version = "3.2", gMaestraDA.GetImpuestosTrasladados32G(xmlv3_2), gMaestraDA.GetImpuestosTrasladados33G(xmlv3_3))
-                                    gRetencionesInfo_List = If(version = "3.2", gMaestraDA.GetImpuestosRetenidos32G(xmlv3_2), gMaestraDA.GetImpuestosRetenidos33G(xmlv3_3))
+                                    ' Taxes are read from the object the file was loaded into:
+                                    ' any version other than "3.3" is built as 3.2 below.
+                                    gTrasladosInfo_List = If(version = "3.3", gMaestraDA.GetImpuestosTrasladados33G(xmlv3_3), gMaestraDA.GetImpuestosTrasladados32G(xmlv3_2))
+                                    gRetencionesInfo_List = If(version = "3.3", gMaestraDA.GetImpuestosRetenidos33G(xmlv3_3), gMaestraDA.GetImpuestosRetenidos32G(xmlv3_2))
                                     ' Payments exist only for 3.3. The Count check below runs only
                                     ' for 3.3 and relies on this list being non-Nothing there.
                                     gPagos_List = If(version = "3.3", gMaestraDA.GetPagosG(FileToProcessFullPath), Nothing)
 
-                                    If version = "3.2" Then
+                                    If version <> "3.3" Then
                                         ' BuildDataBooksG reports failure as a non-empty string.
                                         ' Throwing it lets the inner handler record it as the
                                         ' result message.
