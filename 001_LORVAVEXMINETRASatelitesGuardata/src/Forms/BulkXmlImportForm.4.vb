@@ -695,6 +695,8 @@ Partial Public Class BulkXmlImportForm
                                 ' Tax-authority status is checked only when the checkbox is on and
                                 ' the insert reported no error.
                                 If ChkEValidaEstatusSAT.Checked Then ValidarDocumentosBULK(RelationalTable)
+                            Else
+                                Throw New Exception(gMaestraResult)
                             End If
                             ' The run ends only when every file was either skipped for an empty
                             ' UUID (archivosvalidos) or passed through the per-file loop.
