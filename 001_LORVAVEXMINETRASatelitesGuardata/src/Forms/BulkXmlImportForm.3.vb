@@ -181,10 +181,8 @@ Partial Public Class BulkXmlImportForm
 
     Private Sub ImportXMLRecibidasEdit_ButtonClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibidasEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-            ' Only an empty SelectedPath leaves the box unchanged. The dialog result itself is not
-            ' checked.
-            If String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            ' A cancelled dialog or an empty SelectedPath leaves the box unchanged.
+            If FolderBrowserDialog1.ShowDialog() <> DialogResult.OK OrElse String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 Return
             Else
                 Dim MyImportPath As DevExpress.XtraEditors.ButtonEdit
@@ -201,10 +199,8 @@ Partial Public Class BulkXmlImportForm
 
     Private Sub ImportXMLRecibosEdit_ButtonClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportXMLRecibosEdit.ButtonClick
         Try
-            FolderBrowserDialog1.ShowDialog()
-            ' This handler behaves the same as the received-folder one. Only an empty SelectedPath
-            ' leaves the box as it is.
-            If String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            ' This handler behaves the same as the received-folder one.
+            If FolderBrowserDialog1.ShowDialog() <> DialogResult.OK OrElse String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 Return
             Else
                 Dim MyImportPath As DevExpress.XtraEditors.ButtonEdit
