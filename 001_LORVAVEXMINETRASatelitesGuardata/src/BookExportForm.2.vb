@@ -265,10 +265,9 @@ Partial Public NotInheritable Class BookExportForm
     Private Sub BrowseFolderButtonClick(ByVal sender As System.Object, _
                              ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
         Try
-            Me.FBD.ShowDialog()
             ' Text is written to the sender, so the same handler can serve any ButtonEdit it is
             ' attached to.
-            If Not String.IsNullOrEmpty(Me.FBD.SelectedPath) Then
+            If Me.FBD.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(Me.FBD.SelectedPath) Then
                 TryCast(sender, DevExpress.XtraEditors.ButtonEdit).Text = Me.FBD.SelectedPath
             End If
         Catch ex As Exception
@@ -281,8 +280,7 @@ Partial Public NotInheritable Class BookExportForm
     Private Sub BrowseSecondaryFolderClick(ByVal sender As System.Object, _
                             ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
         Try
-            Me.FBD.ShowDialog()
-            If Not String.IsNullOrEmpty(Me.FBD.SelectedPath) Then
+            If Me.FBD.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(Me.FBD.SelectedPath) Then
                 TryCast(sender, DevExpress.XtraEditors.ButtonEdit).Text = Me.FBD.SelectedPath
             End If
         Catch ex As Exception
