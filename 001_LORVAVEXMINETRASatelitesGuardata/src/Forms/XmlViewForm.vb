@@ -10,6 +10,7 @@ Public Class XmlViewForm
 
 #Region " Propiedades privadas "
     Dim m_gMaestraInfo As Facturak.Entity.CLS_gMaestraInfo
+    Dim m_FileName As String
 
 #End Region
 
@@ -62,16 +63,19 @@ Public Class XmlViewForm
 
             DocumentXML.Save(FileName)
 
+            m_FileName = FileName
             WebBrowser1.Navigate(FileName)
-
-            Try
-                IO.File.Delete(FileName)
-            Catch ex As Exception
-                'Error silencioso
-            End Try
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub XmlViewForm_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Try
+            IO.File.Delete(m_FileName)
+        Catch ex As Exception
+            'Error silencioso
         End Try
     End Sub
 
