@@ -229,7 +229,7 @@ Partial Public NotInheritable Class BookExportForm
                                     ' The Catch below overwrites the message column with the
                                     ' thrown text, so that text is what gets logged. Only the
                                     ' status value set here survives from this block.
-                                    If existingUuids.Select(String.Format(StringLookup.a(1663674995), fileRow(StringLookup.a(1663639813)))).Count() > 0 Then
+                                    If existingUuids.Select(String.Format(StringLookup.a(1663674995), fileRow(StringLookup.a(1663639813)))).Count() > 0 OrElse importedUuids.Contains(CStr(fileRow(StringLookup.a(1663639813)))) Then
                                         fileRow(StringLookup.a(1663666228)) = String.Format(StringLookup.a(1663669750), fileRow(StringLookup.a(1663639779)), fileRow(StringLookup.a(1663650629)))
                                         fileRow(StringLookup.a(1663662991)) = 2
                                         Throw New Exception(StringLookup.a(1663674978))
