@@ -23,7 +23,7 @@ Partial Public NotInheritable Class BookExportForm
     ''' Imports one CFDI file. It rejects duplicates, builds the books in memory, splits payments
     ''' and payroll complements into separate records, logs the outcome, and inserts everything only
     ''' when the whole file succeeded. An empty filePath does nothing. Errors outside the inner Try
-    ''' end the method with no log entry.
+    ''' end the method with no log entry and are shown to the user.
     ''' </summary>
     Private Sub ImportInvoiceFile(filePath As String, applyFilter As Boolean)
         Try
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class BookExportForm
 
                 Dim errorRowBitacora As DataRow = AddXmlFileRow(generalConfigInf, filePath, descriptionOrden, bitacoraInfo)
                 ' A non-empty Resultado means the file was rejected while its row was built. The
-                ' exception goes to the outer Catch, which does nothing, so such a file gets no
+                ' exception goes to the outer Catch, which shows it, so such a file gets no
                 ' log entry and no insert.
                 If Not String.IsNullOrEmpty(errorRowBitacora(ColumnsHeaderIoXML.Resultado).ToString) Then
                     Throw New Exception(errorRowBitacora(ColumnsHeaderIoXML.Resultado).ToString)
@@ -187,9 +187,7 @@ Partial Public NotInheritable Class BookExportForm
                             Dim Cfdversion As String = errorRowBitacora(BookColumns.Version)
                             errorRowBitacora(ColumnsHeaderIoXML.Resultado) = MessageResultsStructures.EnProceso
 
-                            ' Any version other than V33 is parsed as 3.2 here, while the steps
-                            ' below test V32 and V33 separately. A version matching neither builds
-                            ' no books and reads taxes from the empty 3.3 object.
+                            ' Any version other than V33 is parsed, and built below, as 3.2.
                             If Cfdversion = cfdConstants.V33 Then
                                 eFacturacfdp33 = cfdv3_3.Comprobante.LoadFromFile(xmlPath)
                                 ' This replaces the object that received the XML text above. That
@@ -218,15 +216,15 @@ Partial Public NotInheritable Class BookExportForm
                                 valesInfo = ParseFoodVouchers(eFacturakInfoLocal)
                             End If
 
-                            Dim detalleImpuestoTraslacion As List(Of CLS_gTrasladosInfo) = If(Cfdversion = cfdConstants.V32, maestraDAL.GetImpuestosTrasladados32G(CFDKP32), maestraDAL.GetImpuestosTrasladados33G(eFacturacfdp33))
+                            Dim detalleImpuestoTraslacion As List(Of CLS_gTrasladosInfo) = If(Cfdversion = cfdConstants.V33, maestraDAL.GetImpuestosTrasladados33G(eFacturacfdp33), maestraDAL.GetImpuestosTrasladados32G(CFDKP32))
 
-                            Dim detalleImpuestoRetencion As List(Of CLS_gRetencionesInfo) = If(Cfdversion = cfdConstants.V32, maestraDAL.GetImpuestosRetenidos32G(CFDKP32), maestraDAL.GetImpuestosRetenidos33G(eFacturacfdp33))
+                            Dim detalleImpuestoRetencion As List(Of CLS_gRetencionesInfo) = If(Cfdversion = cfdConstants.V33, maestraDAL.GetImpuestosRetenidos33G(eFacturacfdp33), maestraDAL.GetImpuestosRetenidos32G(CFDKP32))
 
                             ' Payments are read only for 3.3; the 3.2 path passes Nothing to
                             ' BuildDataBooksG.
                             Dim ListPago As List(Of CLS_Pago) = If(Cfdversion = cfdConstants.V33, maestraDAL.GetPagosG(xmlPath), Nothing)
 
-                            If Cfdversion = cfdConstants.V32 Then
+                            If Cfdversion <> cfdConstants.V33 Then
                                 Dim _GlobalError As String = bll.BuildDataBooksG(eFacturakInfoLocal, complemento, detalleImpuestoTraslacion, detalleImpuestoRetencion, ListPago, _complementoComercioExteriorList, xmlPath, addendaInfo, valesInfo)
                                 If Not String.IsNullOrEmpty(_GlobalError) Then
                                     Throw New Exception(_GlobalError)
@@ -646,10 +644,13 @@ Partial Public NotInheritable Class BookExportForm
                     If chbXMLViewer.Checked Then
                         ProcessRows(headerTable)
                     End If
+                Else
+                    Throw New Exception(atr)
                 End If
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
