@@ -226,9 +226,7 @@ Partial Public Class ComprobanteImportForm2
 
         Try
 
-            FolderBrowserDialog1.ShowDialog()
-
-            If Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
+            If FolderBrowserDialog1.ShowDialog() = DialogResult.OK AndAlso Not String.IsNullOrEmpty(FolderBrowserDialog1.SelectedPath) Then
                 ' Three ButtonEdits share this handler, so the path goes to whichever box was
                 ' clicked.
                 Dim olue = TryCast(sender, DevExpress.XtraEditors.ButtonEdit)
