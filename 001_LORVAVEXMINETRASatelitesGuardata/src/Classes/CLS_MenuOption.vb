@@ -321,9 +321,7 @@ Public Class CLS_MenuOption
                     Dim DocumentoInicio As String = ""
                     Dim DocumentoFin As String = ""
                     If Me.ParameterList IsNot Nothing AndAlso Me.ParameterList.Count > 0 Then
-                        If Me.ParameterList.Count > 0 Then
-                            DocumentoInicio = Me.ParameterList(0)
-                        End If
+                        DocumentoInicio = Me.ParameterList(0)
                         ' Last is the final parameter, so with a single parameter the same value
                         ' is passed as both arguments. An empty list shows the message below.
                         DocumentoFin = Me.ParameterList.Last
@@ -1263,7 +1261,6 @@ Public Class CLS_MenuOption
                             ReportInfo = objFatturaReportBAL.GetReport("GetComprobantes")
                         End If
 
-                        Dim objGuardataMaestra As CLS_gMaestraInfo = objgMaestraInfo
                         Dim FilePDF As String = $"{objBitacoraBAL.GetMaestraOutputFileName(objgMaestraInfo, name)}.PDF"
                         Dim FileLocation As String = Path.Combine(FilePath, FilePDF)
 

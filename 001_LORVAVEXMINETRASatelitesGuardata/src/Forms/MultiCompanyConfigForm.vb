@@ -255,7 +255,7 @@ Public Class MultiCompanyConfigForm
             ' run if a save in the loop throws.
             If ProjectsConfig Is Nothing Then Throw New ArgumentNullException(NameOf(ProjectsConfig))
             ConfigMultiempresaBAL.Delete()
-            If Not ProjectsConfig Is Nothing AndAlso ProjectsConfig.Count > 0 Then
+            If ProjectsConfig.Count > 0 Then
                 For Each itm In ProjectsConfig
                     ConfigMultiempresaBAL.Save(itm)
                 Next
