@@ -102,13 +102,20 @@ namespace AuditaNET.Forms
                         fw.EnableRaisingEvents = true;
                         // Counts rows that carry an XML link. This total is the denominator shown
                         // by onCreated.
-                        var rows = dt.Select("XML is not null or XML <> ''", "", DataViewRowState.CurrentRows);
+                        var rows = dt.Select("XML is not null and XML <> ''", "", DataViewRowState.CurrentRows);
                         if (rows != null) ArchivosDescargables = rows.Length;
                         var handler = new XMLSATHandler();
-                        handler.ParallelDownload(dt, folder, cookie);
-                        fw.EnableRaisingEvents = false;
-                        fw.Created -= new System.IO.FileSystemEventHandler(onCreated);
-                        fw = null;
+                        try
+                        {
+                            handler.ParallelDownload(dt, folder, cookie);
+                        }
+                        finally
+                        {
+                            fw.EnableRaisingEvents = false;
+                            fw.Created -= new System.IO.FileSystemEventHandler(onCreated);
+                            fw.Dispose();
+                            fw = null;
+                        }
                         // Resets the progress counter so the next run starts again from 1.
                         rowIndex = 0;
                     }
@@ -752,7 +759,7 @@ namespace AuditaNET.Forms
                         CLS_gComproanteSAT_BAL gcomprobanteBAL = new CLS_gComproanteSAT_BAL();
                         int idGMaestra = 0;
                         ClientsDataset = new CLS_BookDataset("eClient", "1 > 2", null, gmaestraBAL.ConnectionString);
-                        SuppliersDataset = new CLS_BookDataset("eClient", "1 > 2", null, gmaestraBAL.ConnectionString);
+                        SuppliersDataset = new CLS_BookDataset("eSupplier", "1 > 2", null, gmaestraBAL.ConnectionString);
                         TrabajadorDataset = new CLS_BookDataset("eTrabajador", "1 > 2", null, gmaestraBAL.ConnectionString);
                         ProductDataset = new CLS_BookDataset("eProduct", "1 > 2", null, gmaestraBAL.ConnectionString);
                         SupplierProductDataset = new CLS_BookDataset("eProductSupplier", "1 > 2", null, gmaestraBAL.ConnectionString);
@@ -765,9 +772,8 @@ namespace AuditaNET.Forms
                             {
                                 SplashScreenManager2.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", total, dt.Rows.Count));
                                 Application.DoEvents();
-                                CLS_gMaestraInfo gmaestraInfo = ioBAL.GetXMLInfo(file.FullName, ref bitacoraInfo);
                                 bitacoraInfo = new CLS_BitacoraInfo();
-                                bitacoraInfo = bitacoraBAL.GetEntityObjects(idGMaestra);
+                                CLS_gMaestraInfo gmaestraInfo = ioBAL.GetXMLInfo(file.FullName, ref bitacoraInfo);
                                 Comprobante comprobante = Comprobante.LoadFromFile(file.FullName);
                                 if (gmaestraInfo == null)
                                 {
@@ -928,7 +934,7 @@ namespace AuditaNET.Forms
                                 }
                             }
                         }
-                        // Errors while recording the rows without files are ignored.
+                        // Errors while recording the rows without files are shown to the user.
                         if (idsWithoutFiles.Count > 0)
                         {
                             try
@@ -952,7 +958,7 @@ namespace AuditaNET.Forms
                                         gmaestraInfo.uuid = dt.Rows[i]["UUID"].ToString();
                                         gmaestraInfo.RFCEmisor = dt.Rows[i]["RFC Emisor"].ToString();
                                         gmaestraInfo.RFCReceptor = dt.Rows[i]["RFC Receptor"].ToString();
-                                        gmaestraInfo.RazonSocialEmisor = dt.Rows[i]["UUIRazón Social EmisorD"].ToString();
+                                        gmaestraInfo.RazonSocialEmisor = dt.Rows[i]["Razón Social Emisor"].ToString();
                                         gmaestraInfo.RazonSocialReceptor = dt.Rows[i]["Razón Social Receptor"].ToString();
                                         gmaestraInfo.FechaFacturacion = Convert.ToDateTime(dt.Rows[i]["Fecha de Emisión"]);
                                         gmaestraInfo.FechaTimbrado = Convert.ToDateTime(dt.Rows[i]["Fecha de Timbrado"]);
@@ -963,8 +969,9 @@ namespace AuditaNET.Forms
                                     }
                                 }
                             }
-                            catch (Exception)
+                            catch (Exception ex)
                             {
+                                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                             }
                         }
                     }
@@ -985,9 +992,9 @@ namespace AuditaNET.Forms
             }
             catch (Exception ex)
             {
-                // When the wait form is visible it is only closed and no message is shown.
+                // When the wait form is visible it is closed before the message is shown.
                 if (SplashScreenManager2.IsSplashFormVisible) SplashScreenManager2.CloseWaitForm();
-                else MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
 
@@ -1025,15 +1032,20 @@ namespace AuditaNET.Forms
             }
         }
 
+        private readonly object onCreatedLock = new object();
+
         private void onCreated(object sender, FileSystemEventArgs e)
         {
-            rowIndex++;
-            // Reopens the wait form if a prompt or another step closed it.
-            if (!SplashScreenManager2.IsSplashFormVisible) SplashScreenManager2.ShowWaitForm();
-            SplashScreenManager2.SetWaitFormDescription(string.Format("{0} de {1} Comprobantes.", rowIndex, ArchivosDescargables));
-            // The file name up to its first dot is taken as the UUID of the row to mark.
-            string uuidComprobante = e.Name.Substring(0, e.Name.IndexOf('.'));
-            CLS_SATBot.ReportRowAsDownloaded(uuidComprobante, ComprobantesSAT);
+            lock (onCreatedLock)
+            {
+                rowIndex++;
+                // Reopens the wait form if a prompt or another step closed it.
+                if (!SplashScreenManager2.IsSplashFormVisible) this.BeginInvoke(new MethodInvoker(() => { if (!SplashScreenManager2.IsSplashFormVisible) SplashScreenManager2.ShowWaitForm(); }));
+                else SplashScreenManager2.SetWaitFormDescription(string.Format("{0} de {1} Comprobantes.", rowIndex, ArchivosDescargables));
+                // The file name up to its first dot is taken as the UUID of the row to mark.
+                string uuidComprobante = e.Name.Substring(0, e.Name.IndexOf('.'));
+                CLS_SATBot.ReportRowAsDownloaded(uuidComprobante, ComprobantesSAT);
+            }
         }
 
         private void SATwebBrowser_DocumentCompleted(object sender, WebBrowserDocumentCompletedEventArgs e)
