@@ -129,8 +129,9 @@ namespace AuditaNET.Forms
                         }
                     }
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
+                    MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                     return;
                 }
                 finally
