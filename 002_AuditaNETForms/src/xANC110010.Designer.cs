@@ -374,7 +374,7 @@ namespace AuditaNET.Forms
                     CLS_GeneralConfig_BAL oGeneralConfigBAL = new CLS_GeneralConfig_BAL();
                     CLS_GeneralConfig_Info GeneralInfo = oGeneralConfigBAL.GetGeneralConfigInfo();
 
-                    if (GeneralInfo.ImportarZalbeno)
+                    if (GeneralInfo != null && GeneralInfo.ImportarZalbeno)
                     {
                         TrabajadoresZalbenobarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Always;
                     }
@@ -763,19 +763,27 @@ namespace AuditaNET.Forms
                         arlWhere.Add(tempIds);
                         // Obtener el objeto del gComprobante del banco de datos.
                         CLS_QRCodeBAL qrBAL = new CLS_QRCodeBAL();
-                        CLS_gComprobanteInfo gComprobanteInfo = new CLS_gComprobanteInfo();
-                        gComprobanteInfo = new CLS_gComproanteSAT_BAL().GetEntityObject(gMaestraInfo.ID);
-                        // Verificar si existe el objeto
-                        if (gComprobanteInfo != null)
+                        for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
                         {
-                            qrBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, (int)CLS_QRCodeBAL.QRCodeModesEnum.AUDITANETSAT);
+                            gMaestraInfo = this.TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
+                            CLS_gComprobanteInfo gComprobanteInfo = new CLS_gComprobanteInfo();
+                            gComprobanteInfo = new CLS_gComproanteSAT_BAL().GetEntityObject(gMaestraInfo.ID);
+                            // Verificar si existe el objeto
+                            if (gComprobanteInfo != null)
+                            {
+                                qrBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, (int)CLS_QRCodeBAL.QRCodeModesEnum.AUDITANETSAT);
+                            }
                         }
                         //mostrar el reporte
                         CLS_Report oReport = new CLS_Report();
                         oReport.connectionString = GLOBAL.CONFIG.SystemConnectionString;
                         oReport.PerformReport(gReportInfo.Id, arlWhere);
                         //eliminar Codigo QR
-                        qrBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                        for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
+                        {
+                            gMaestraInfo = this.TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
+                            qrBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                        }
                         //limpiar la seleccion
                         this.TempGridCheckMarkSelection.ClearSelection();
                     }
@@ -834,7 +842,7 @@ namespace AuditaNET.Forms
                                     }
                                     catch (System.Exception exXml)
                                     {
-                                        falloXML = String.Format("La factura con UUID [{0}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT. {1}", oMaestraInfo.uuid, exXml.Message);
+                                        falloXML += String.Format("La factura con UUID [{0}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT. {1}", oMaestraInfo.uuid, exXml.Message) + Environment.NewLine;
 
 
                                     }
@@ -913,7 +921,7 @@ namespace AuditaNET.Forms
                                 String strPath = System.IO.Path.Combine(path, sPath);
                                 CLS_ReportInfo gReportInfo;
                                 CLS_ReportBAL oReportBAL = new CLS_ReportBAL();
-                                gReportInfo = string.Compare(oMaestraInfo.Origen, BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value) == 0 ? oReportBAL.GetReport("GetRecibosSAT") : oReportBAL.GetReport("GetComprobantesSAT");
+                                gReportInfo = string.Compare(oMaestraInfo.Origen.Trim(), BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value.Trim()) == 0 ? oReportBAL.GetReport("GetRecibosSAT") : oReportBAL.GetReport("GetComprobantesSAT");
 
                                 if (gReportInfo == null)
                                 {
