@@ -350,13 +350,13 @@ namespace AuditaNET.Forms
                         {
                             foreach (var gMaestra in maestrasXAgrupacion)
                             {
-                                // The button's state is set by each row in turn, so the last row
-                                // looped over decides whether it ends up enabled.
+                                // The first row resets the button's state, and any qualifying
+                                // row after that enables it.
                                 if (gMaestra.Origen.Trim() == "Recibos de Nómina" && string.Equals(gMaestra.TipoComprobante, "egreso"))
                                 {
                                     TrabajadoresZalbenobarButtonItem.Enabled = true;
                                 }
-                                else
+                                else if (list.Count == 0)
                                 {
                                     TrabajadoresZalbenobarButtonItem.Enabled = false;
                                 }
@@ -718,14 +718,14 @@ namespace AuditaNET.Forms
                         string origenStr = arrOrigenes[i];
 
                         // A source is fetched only while its Consultado flag is false. Because
-                        // UpdateOrigen runs before the query, the flag is already set if the query
-                        // then throws. In that case a source already marked as queried returns no
+                        // UpdateOrigen runs after the query, the flag stays clear if the query
+                        // throws. A source already marked as queried returns no
                         // rows in this run.
                         if (OrigenesConsultados.Exists(x => x.Nombre == origenStr.Replace("'", string.Empty) && x.Consultado == false))
                         {
-                            UpdateOrigen(origenStr.Replace("'", string.Empty));
-
                             var totalesxorigen = CurrentSettings.m_gMaestraBAL.GetEntityObjectsbyMesAño_MISATIX(Mes, Anio, false, CurrentSettings.FieldsMaestra, origenStr);
+
+                            UpdateOrigen(origenStr.Replace("'", string.Empty));
 
                             // Rows are split by Cancelado into valid receipts (list1) and
                             // cancelled receipts (list2). The receiver chooses which to show from
