@@ -210,6 +210,7 @@ namespace AuditaNET.Forms
                                     TempGridCheckMarkSelection.ClearSelection();
 
                                     List<CLS_gMaestraInfo> gMaestralist = new List<CLS_gMaestraInfo>();
+                                    TrabajadoresZalbenobarButtonItem.Enabled = false;
 
                                     foreach (var Agrupacion in ctrL_GeneralAgrupacion1.AgrupacionIdList)
                                     {
@@ -222,13 +223,10 @@ namespace AuditaNET.Forms
                                         {
                                             foreach (CLS_gMaestraInfo gM in gMaestraByAgrupacion)
                                             {
-                                                // Each invoice overwrites the button state, so only
-                                                // the last invoice processed decides whether the
-                                                // workers button is enabled.
+                                                // Any payroll expense invoice enables the workers
+                                                // button, which starts disabled for the grid.
                                                 if (gM.Origen.Trim() == "Recibos de Nómina" && string.Equals(gM.TipoComprobante, "egreso"))
                                                     TrabajadoresZalbenobarButtonItem.Enabled = true;
-                                                else
-                                                    TrabajadoresZalbenobarButtonItem.Enabled = false;
 
                                                 // Amounts are replaced in place on the shared list
                                                 // items, and SeConvirtioMXN marks each item as
@@ -282,7 +280,7 @@ namespace AuditaNET.Forms
                                             // Payroll receipts keep whatever visibility the
                                             // payment date column already has. Every other origin
                                             // hides it.
-                                            if (!string.Equals(Origen, ("Recibos de Nómina").Trim()))
+                                            if (!string.Equals(Origen.Trim(), "Recibos de Nómina"))
                                                 FechaPagoGridColumn.Visible = false;
 
                                             MontoPagoGridColumn.Visible = false;
@@ -524,6 +522,9 @@ namespace AuditaNET.Forms
 
         private void ValidarVsSATBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
+            if (!bEnableEvents)
+                return;
+            bEnableEvents = false;
             try
             {
                 string MessageBoxText;
@@ -753,6 +754,8 @@ namespace AuditaNET.Forms
 
         private void CrearGrupoBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
+            if (!bEnableEvents)
+                return;
             try
             {
                 if (bEnableEvents)
@@ -774,16 +777,17 @@ namespace AuditaNET.Forms
 
                     if (selection.Count > 0)
                     {
-                        xANC300010 xANC300010 = new xANC300010()
+                        using (xANC300010 xANC300010 = new xANC300010()
                         {
                             CurrentSatellite_Misatix = CurrentSatellite_MISATIX,
                             CurrentSettings_Misatix = CurrentSettings_MISATIX,
                             gMaestraList = selection,
                             MesProceso = MonthComboBoxEdit.SelectedIndex + 1,
                             AnioProceso = Convert.ToInt32(AnioSpinEdit.EditValue)
-                        };
-
-                        xANC300010.ShowDialog();
+                        })
+                        {
+                            xANC300010.ShowDialog();
+                        }
 
                         // The selection is cleared after the group dialog closes.
                         TempGridCheckMarkSelection.ClearSelection();
