@@ -128,13 +128,14 @@ namespace AuditaNET.Forms
                                         session.putVar("UUID_FIELD", gMaestraInfo.uuid);
                                         session.putVar("TOTAL_FIELD", gMaestraInfo.Total.ToString());
                                         Close();
+                                        return;
                                     }
                                 }
                             }
                             // PerformClick only raises the search handler while bEnableEvents is
                             // true, because that handler checks the same flag. So it is switched
                             // on just for this call, then off again until finally restores it.
-                            // This line is also reached after Close().
+                            // This line is not reached after Close().
                             bEnableEvents = true;
                             SearchSimpleButton.PerformClick();
                             bEnableEvents = false;
@@ -299,8 +300,8 @@ namespace AuditaNET.Forms
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
                                 // After the loop, gMaestraInfo refers to the last selected row.
-                                // The QR code below is therefore built and deleted only for that
-                                // row, even when several invoices are printed.
+                                // The QR codes below are built and deleted for every selected
+                                // row, so each printed invoice gets its own.
                                 gMaestraInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
                                 if (string.IsNullOrEmpty(ids))
                                 {
@@ -314,24 +315,32 @@ namespace AuditaNET.Forms
                             reportIds.Add(ids);
 
                             CLS_QRCodeBAL QRCodeBAL = new CLS_QRCodeBAL();
-                            var comprobanteInfo = new CLS_gComprobanteInfo();
-                            comprobanteInfo = CurrentSettings_MISATIX.ComprobanteBAL.GetEntityObject(gMaestraInfo.ID);
-                            if (comprobanteInfo != null)
+                            for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                // The QR image is inserted under key 99 just before the report
-                                // runs and removed right after it, so the report can read it only
-                                // during that window. If PerformReport throws, the delete is
-                                // skipped and the row stays in place.
-                                QRCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio,
-                                       gMaestraInfo.VersionCFDI, comprobanteInfo.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor,
-                                    gMaestraInfo.uuid, 2);
+                                gMaestraInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
+                                var comprobanteInfo = new CLS_gComprobanteInfo();
+                                comprobanteInfo = CurrentSettings_MISATIX.ComprobanteBAL.GetEntityObject(gMaestraInfo.ID);
+                                if (comprobanteInfo != null)
+                                {
+                                    // The QR image is inserted under key 99 just before the report
+                                    // runs and removed right after it, so the report can read it only
+                                    // during that window. If PerformReport throws, the delete is
+                                    // skipped and the rows stay in place.
+                                    QRCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio,
+                                           gMaestraInfo.VersionCFDI, comprobanteInfo.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor,
+                                        gMaestraInfo.uuid, 2);
+                                }
                             }
 
                             CLS_Report tm_Grp_Report = new CLS_Report();
                             tm_Grp_Report.connectionString = CONFIG.SystemConnectionString;
                             tm_Grp_Report.PerformReport(ReportInfo.Id, reportIds, 0);
 
-                            QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                            for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
+                            {
+                                gMaestraInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
+                                QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                            }
 
                             TempGridCheckMarkSelection.ClearSelection();
                         }
@@ -400,21 +409,25 @@ namespace AuditaNET.Forms
                         var tempFile = System.IO.Path.Combine(temp, attachInfo.FileName);
                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(tempFile, attachInfo.FileData);
 
-                        System.Diagnostics.Process process = new System.Diagnostics.Process();
-                        process.StartInfo.FileName = tempFile;
-                        process.Start();
-                        // WaitForExit blocks the UI thread until the viewer process ends, so the
-                        // temp file can be deleted only after the viewer is done with it. A failed
-                        // delete is ignored and the file is left behind.
-                        process.WaitForExit();
-
-                        try
+                        using (System.Diagnostics.Process process = new System.Diagnostics.Process())
                         {
-                            System.IO.File.Delete(tempFile);
-                        }
-                        catch
-                        {
+                            process.StartInfo.FileName = tempFile;
+                            if (process.Start())
+                            {
+                                // WaitForExit blocks the UI thread until the viewer process ends, so the
+                                // temp file can be deleted only after the viewer is done with it. A failed
+                                // delete is ignored and the file is left behind.
+                                process.WaitForExit();
 
+                                try
+                                {
+                                    System.IO.File.Delete(tempFile);
+                                }
+                                catch
+                                {
+
+                                }
+                            }
                         }
                     }
                     else
@@ -505,9 +518,9 @@ namespace AuditaNET.Forms
                                     {
                                         try
                                         {
-                                            // The counter starts at 0, so the first of 3 files
-                                            // shows [0 de 3].
-                                            splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i, TempGridCheckMarkSelection.SelectedCount));
+                                            // The counter is shown from 1, so the first of 3 files
+                                            // shows [1 de 3].
+                                            splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i + 1, TempGridCheckMarkSelection.SelectedCount));
                                             splashScreenManager1.SetWaitFormDescription(string.Format("Exportando [{0}] ...", gMaestraInfo.uuid));
                                             var sXML = CurrentSettings_MISATIX.m_gMaestraBAL.GetGenericXML(gMaestraInfo.uuid);
 
@@ -595,7 +608,6 @@ namespace AuditaNET.Forms
                                     splashScreenManager1.SetWaitFormCaption("Exportando PDF");
                                     splashScreenManager1.SetWaitFormDescription("...");
                                 }
-                                CrystalDecisions.CrystalReports.Engine.ReportDocument reportCR = new CrystalDecisions.CrystalReports.Engine.ReportDocument();
                                 for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                                 {
                                     splashScreenManager1.SetWaitFormDescription(string.Format("{0} de {1}", i + 1, TempGridCheckMarkSelection.SelectedCount));
@@ -606,7 +618,7 @@ namespace AuditaNET.Forms
                                     var fileName = Path.Combine(path, nombre);
                                     // The QR code is built for every row, even rows whose stored
                                     // PDF is copied as-is. It is deleted at the end of each pass,
-                                    // and skipped if the row throws.
+                                    // even if the row throws.
                                     CLS_QRCodeBAL QRCodeBAL = new CLS_QRCodeBAL();
                                     var comprobanteInfo = new CLS_gComprobanteInfo();
                                     comprobanteInfo = CurrentSettings_MISATIX.ComprobanteBAL.GetEntityObject(gMaestraInfo.ID);
@@ -617,6 +629,8 @@ namespace AuditaNET.Forms
                                             gMaestraInfo.uuid, 2);
                                     }
 
+                                    try
+                                    {
                                     if (gMaestraInfo.IdPDF > 0)
                                     {
                                         CLS_FileAttachInfo attachInfo =
@@ -628,8 +642,8 @@ namespace AuditaNET.Forms
                                             {
                                                 LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(fileName, attachInfo.FileData);
                                                 // The log entry names the file as Serie and Folio
-                                                // with an .xml extension, although a PDF is written.
-                                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
+                                                // with a .pdf extension.
+                                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
                                             }
                                         }
                                     }
@@ -669,7 +683,11 @@ namespace AuditaNET.Forms
                                           reportDocument.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, fileName);
                                         }
                                     }
-                                    QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                                    }
+                                    finally
+                                    {
+                                        QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                                    }
                                 }
 
                                 if (splashScreenManager1.IsSplashFormVisible)
@@ -829,7 +847,7 @@ namespace AuditaNET.Forms
         /// Builds a fresh en-US NumberFormatInfo on every cell paint, so money columns show a
         /// dollar sign and dot decimals whatever the machine culture is. CurrencyNegativePattern 14
         /// is the .NET pattern that wraps negatives in parentheses with the symbol inside, so
-        /// -1234.5 shows as ($1,234.50).
+        /// -1234.5 shows as ($ 1,234.50), as in the other invoice windows.
         /// </summary>
         private void ImportGrid1View_CustomColumnDisplayText(object sender, CustomColumnDisplayTextEventArgs e)
         {
