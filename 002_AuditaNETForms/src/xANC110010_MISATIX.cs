@@ -200,9 +200,8 @@ namespace AuditaNET.Forms
             if (CurrentSatellite_MISATIX == SatelliteType.AuditaNET)
             {
                 #region Auditanet
-                // Appends "SAT" to the caption on each call, so calling this twice repeats the
-                // suffix.
-                this.Text = string.Format("{0} {1}", this.Text, "SAT");
+                // Appends "SAT" to the caption once; later calls leave the caption as it is.
+                if (!this.Text.EndsWith(" SAT")) { this.Text = string.Format("{0} {1}", this.Text, "SAT"); }
 
                 CancelarbarButtonItem.Visibility = BarItemVisibility.Never;
                 ValidarVsSATBarButtonItem.Visibility = BarItemVisibility.Always;
@@ -316,14 +315,15 @@ namespace AuditaNET.Forms
         {
             try
             {
+                this.OrigenlabelControl.Text = string.Empty;
                 var _permissionBal = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL();
                 if (CurrentSatellite_MISATIX == SatelliteType.AuditaNET)
                 {
                     var permissions = _permissionBal.GetUserPermissionsOverAuditaNet();
                     if (permissions != null)
                     {
-                        // Text is appended, not replaced, so running this again without clearing
-                        // the label produces duplicate entries.
+                        // The label is cleared above and then appended to, so running this again
+                        // rebuilds the list without duplicate entries.
                         if (permissions[0]) { this.OrigenlabelControl.Text += this.OrigenlabelControl.Text != string.Empty ? ",'Clientes'" : "'Clientes'"; }
                         if (permissions[1]) { this.OrigenlabelControl.Text += this.OrigenlabelControl.Text != string.Empty ? ",'Proveedores'" : "'Proveedores'"; }
                         if (permissions[2]) { this.OrigenlabelControl.Text += this.OrigenlabelControl.Text != string.Empty ? ",'Recibos de Nómina'" : "'Recibos de Nómina'"; }
