@@ -263,7 +263,11 @@ namespace AuditaNET.Forms {
         try {
           switch (e.Response.StepCustom) {
             case "ERROR":
+              SetProgramMessage(string.Empty);
+              LoadingSplash.Hide();
+              ctrL_GeneralAgrupacion1.pivot.Enabled = true;
               MessageBox.Show(string.Format("El proceso terminó con error: {0}", e.Response.MssgError), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+              bEnableEvents = true;
               break;
             case "MESSAGE":
               SetProgramMessage(e.Response.StrValue);
@@ -295,6 +299,7 @@ namespace AuditaNET.Forms {
             case "ERROR":
               SetProgramMessage(string.Empty);
               LoadingSplash.Hide();
+              ctrL_GeneralAgrupacion1.pivot.Enabled = true;
               MessageBox.Show(string.Format("El proceso terminó con error: {0}", e.Response.MssgError), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning);
               bEnableEvents = true;
               break;
@@ -346,6 +351,7 @@ namespace AuditaNET.Forms {
                     imp_field.SummaryItem.FieldName = imp_field.FieldName;
                     imp_field.SummaryItem.DisplayFormat = "{0:C}";
                     imp_field.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum;
+                    ImportGrid1View.CustomUnboundColumnData -= ImportGrid1View_CustomUnboundColumnData;
                     ImportGrid1View.CustomUnboundColumnData += ImportGrid1View_CustomUnboundColumnData;
                     columnasNuevas.Add(imp_field.FieldName);
                   }
