@@ -95,6 +95,9 @@ namespace AuditaNET.Forms
 
     private void ValidarVsSATBarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
     {
+      if (!this.bEnableEvents)
+        return;
+      this.bEnableEvents = false;
       try
       {
         int num1 = 0;
@@ -533,11 +536,17 @@ namespace AuditaNET.Forms
           // connection string instead of the system one.
           if (string.IsNullOrEmpty(username) && string.IsNullOrEmpty(password))
             connection = "";
-          new CLS_Report()
+          try
           {
-            connectionString = connection
-          }.PerformReport(this.ReportInfo.Id, arrayList, 0);
-          clsQrCodeBal.DeleteQRCode(num, empty);
+            new CLS_Report()
+            {
+              connectionString = connection
+            }.PerformReport(this.ReportInfo.Id, arrayList, 0);
+          }
+          finally
+          {
+            clsQrCodeBal.DeleteQRCode(num, empty);
+          }
           this.TempGridCheckMarkSelection.ClearSelection();
         }
       }
@@ -610,7 +619,8 @@ namespace AuditaNET.Forms
         }
         else if (MessageBox.Show("Este documento no tiene un PDF adjunto, ¿desea agregar uno?", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) == DialogResult.Yes)
         {
-          OpenFileDialog openFileDialog = new OpenFileDialog();
+          using (OpenFileDialog openFileDialog = new OpenFileDialog())
+          {
           openFileDialog.Filter = "Pdf files (*.pdf)|*.pdf";
           openFileDialog.RestoreDirectory = true;
           if (openFileDialog.ShowDialog() == DialogResult.OK)
@@ -631,6 +641,7 @@ namespace AuditaNET.Forms
             int num = clsFileAttach.Save(fileAttachInfo);
             selectedRow.IdPDF = num;
             this.CurrentSettings.m_gMaestraBAL.Save(selectedRow, (string) null, (CLS_SqlCommandWithTransaction) null);
+          }
           }
         }
       }
