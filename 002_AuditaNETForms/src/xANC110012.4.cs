@@ -74,9 +74,9 @@ namespace AuditaNET.Forms
 								{
 									try
 									{
-										// i is zero-based here, so the first invoice of three
-										// shows "Exportando [0 de 3]".
-										splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i, TempGridCheckMarkSelection.SelectedCount));
+										// i is zero-based here, so one is added and the first invoice
+										// of three shows "Exportando [1 de 3]".
+										splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i + 1, TempGridCheckMarkSelection.SelectedCount));
 										splashScreenManager1.SetWaitFormDescription(string.Format("Exportando [{0}] ...", oMaestra.uuid));
 
 										string xml = CurrentSettings.m_gMaestraBAL.GetGenericXML(oMaestra.uuid);
@@ -120,7 +120,10 @@ namespace AuditaNET.Forms
 				{
 					// The check-mark selection is cleared on every exit path, including a
 					// cancelled folder dialog and an error.
-					TempGridCheckMarkSelection.ClearSelection();
+					if (TempGridCheckMarkSelection != null)
+					{
+						TempGridCheckMarkSelection.ClearSelection();
+					}
 					if (splashScreenManager1.IsSplashFormVisible)
 					{
 						splashScreenManager1.CloseWaitForm();
@@ -167,6 +170,8 @@ namespace AuditaNET.Forms
 							// invoice and closed after the loop.
 							ReportDocument doc = CLS_Report.LoadRPT(sReportCFD, null);
 							ReportDocument doc2 = CLS_Report.LoadRPT(sReportCFD2, null);
+							try
+							{
 							// The QR row is keyed by this id plus the invoice ID. It is inserted
 							// before the invoice is rendered and deleted after it, so the reports
 							// can read it while exporting.
@@ -198,6 +203,8 @@ namespace AuditaNET.Forms
 									oMaestra.uuid,
 									2);
 								}
+								try
+								{
 								// An invoice with a stored PDF attachment is written as-is,
 								// without rendering a report.
 								if (oMaestra.IdPDF > 0)
@@ -231,10 +238,17 @@ namespace AuditaNET.Forms
 									rep.SetParameterValue("@gMaestraIds", oMaestra.ID.ToString());
 									rep.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, sPathFile);                                    
 								}
+								}
+								finally
+								{
 								// The QR row is deleted even when no QR row was inserted because
 								// the comprobante was null.
 								oQRCode.DeleteQRCode(QRID, oMaestra.ID);
+								}
 							}
+							}
+							finally
+							{
 							doc.Close();
 							doc.Dispose();
 							doc = null;
@@ -242,6 +256,7 @@ namespace AuditaNET.Forms
 							doc2.Close();
 							doc2.Dispose();
 							doc2 = null;
+							}
 							if (splashScreenManager1.IsSplashFormVisible)
 							{
 								splashScreenManager1.CloseWaitForm();
@@ -306,9 +321,11 @@ namespace AuditaNET.Forms
 										//Quitamos los espacios entre tags
 										sXML = Regex.Replace(sXML, @">\s+<", "><");
 
-										StreamWriter sw = new StreamWriter(System.IO.Path.Combine(sPath, string.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(oMaestra, CurrentSettings.OutputNameFormat))));
-										sw.Write(sXML);
-										sw.Close();
+										using (StreamWriter sw = new StreamWriter(System.IO.Path.Combine(sPath, string.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(oMaestra, CurrentSettings.OutputNameFormat)))))
+										{
+											sw.Write(sXML);
+											sw.Close();
+										}
 
 										CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", oMaestra.Serie, oMaestra.Folio), "", 0, "Descarga OK", oMaestra.Origen, "");
 
