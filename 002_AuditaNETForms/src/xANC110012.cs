@@ -236,9 +236,9 @@ namespace AuditaNET.Forms
 
             if (CurrentSatellite == SatelliteType.AuditaNET)
             {
-                // The "SAT" suffix is added each time this runs, so repeated loads make the title
-                // longer.
-                Text = String.Format("{0} {1}", Text, "SAT");
+                // The "SAT" suffix is added only once, so repeated loads keep the same title.
+                if (!Text.EndsWith(" SAT"))
+                    Text = String.Format("{0} {1}", Text, "SAT");
 
                 CancelarbarButtonItem.Visibility = BarItemVisibility.Never;
                 ValidarVsSATBarButtonItem.Visibility = BarItemVisibility.Always;
@@ -352,6 +352,7 @@ namespace AuditaNET.Forms
         {
             try
             {
+                OrigenlabelControl.Text = string.Empty;
                 var permissions = new CLS_PermissionBAL();
                 if (CurrentSatellite == SatelliteType.AuditaNET)
                 {
