@@ -180,11 +180,9 @@ namespace AuditaNET.Forms
                         string origen = Origenes[i];
                         // Each source is queried only once per search. The quotes in the source
                         // list are stripped before it is matched against OrigenesConsultados, and
-                        // UpdateOrigen marks the source as done before the query.
+                        // UpdateOrigen marks the source as done once its invoices are loaded.
                         if (this.OrigenesConsultados.Exists(x => x.Nombre == origen.Replace("'", string.Empty) && x.Consultado == false))
                         {                            
-                            UpdateOrigen(origen.Replace("'", string.Empty));
-
                             List<CLS_gMaestraInfo> m_gMaestraList_ = this.CurrentSettings.m_gMaestraBAL.GetEntityObjectsbyMesAño(
                             MonthComboBoxEdit.SelectedItem.ToString(), Convert.ToInt32(AnioSpinEdit.EditValue), false, this.CurrentSettings.FieldsMaestra, origen);
 
@@ -193,6 +191,8 @@ namespace AuditaNET.Forms
                             // query again.
                             this.m_gMaestraVigeList.AddRange(m_gMaestraList_.FindAll(x => x.Cancelado == false));
                             this.m_gMaestraCancList.AddRange(m_gMaestraList_.FindAll(x => x.Cancelado == true));
+
+                            UpdateOrigen(origen.Replace("'", string.Empty));
                             
 
                             //  Obtenemos los impuestos
@@ -289,6 +289,7 @@ namespace AuditaNET.Forms
                     this.Cursor = Cursors.WaitCursor;
                     TempGridCheckMarkSelection.ClearSelection();
                     List<CLS_gMaestraInfo> m_gMaestraListFilter = new List<CLS_gMaestraInfo>(); ;
+                    TrabajadoresZalbenobarButtonItem.Enabled = false;
 
                     foreach (int Agrupacion in ctrL_GeneralAgrupacion1.AgrupacionIdList)
                     {
@@ -297,13 +298,10 @@ namespace AuditaNET.Forms
                         {
                             foreach (CLS_gMaestraInfo filtro in listAgrupacion)
                             {
-                                // The Zalbeno workers button follows the last invoice checked. Its
-                                // state is decided by whether that final invoice is an "egreso"
-                                // payroll receipt.
+                                // The Zalbeno workers button is enabled when any selected invoice
+                                // is an "egreso" payroll receipt.
                                 if (filtro.Origen.Trim() == "Recibos de Nómina" && string.Equals(filtro.TipoComprobante, "egreso"))
                                     TrabajadoresZalbenobarButtonItem.Enabled = true;
-                                else
-                                    TrabajadoresZalbenobarButtonItem.Enabled = false;
 
                                 // The amounts are converted in place on the shared objects and
                                 // then flagged SeConvirtioMXN, so a later pass over the same
@@ -396,10 +394,8 @@ namespace AuditaNET.Forms
                             return;
                         }
 
-                        // SelectedItem is not null-checked, so with no month chosen ToString()
-                        // throws a NullReferenceException. That exception is shown by the catch
-                        // instead of this message.
-                        if (string.IsNullOrEmpty(MonthComboBoxEdit.SelectedItem.ToString()))
+                        // With no month chosen SelectedItem is null, and this message is shown.
+                        if (MonthComboBoxEdit.SelectedItem == null || string.IsNullOrEmpty(MonthComboBoxEdit.SelectedItem.ToString()))
                         {
                             MessageBox.Show("Debe establecer un mes.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                             bEnableEvents = true;
@@ -503,11 +499,9 @@ namespace AuditaNET.Forms
                                 string CountDoc = dr["Comprobantes"].ToString().Replace("'", "");
                                 if (!string.IsNullOrWhiteSpace(CountDoc))
                                 {                                    
-                                    // This adds the raw cell and not the stripped CountDoc, so a
-                                    // value that still holds quotes or other text after the blank
-                                    // check makes Convert.ToInt32 throw and ends in the catch
-                                    // below.
-                                    TotalComprobantesCalculo += Convert.ToInt32(dr["Comprobantes"]);
+                                    // This adds the stripped CountDoc, so quotes in the cell do
+                                    // not make Convert.ToInt32 throw.
+                                    TotalComprobantesCalculo += Convert.ToInt32(CountDoc);
                                 }
                             }
                         }
