@@ -425,6 +425,7 @@ namespace AuditaNET.Forms
                                 sessionVars.putVar("TOTAL_FIELD", CLS_gMaestraInfo.Total.ToString());
 
                                 Close();
+                                return;
                             }
                         }
 
@@ -598,15 +599,19 @@ namespace AuditaNET.Forms
 
                         reportParameters.Add(ids);
 
-                        var report = new CLS_Report();
-                        report.PerformReport(
-                            ReportInfo.Id,
-                            reportParameters,
-                            0);
-
-                        // QR codes are temporary and exist only for the duration of the report. If
-                        // the report throws, this line is skipped.
-                        qRCodeBAL.DeleteQRCode(tipoPolizaId, ids);
+                        try
+                        {
+                            var report = new CLS_Report();
+                            report.PerformReport(
+                                ReportInfo.Id,
+                                reportParameters,
+                                0);
+                        }
+                        finally
+                        {
+                            // QR codes are temporary and exist only for the duration of the report.
+                            qRCodeBAL.DeleteQRCode(tipoPolizaId, ids);
+                        }
                         TempGridCheckMarkSelection.ClearSelection();
                     }
                 }
