@@ -368,13 +368,14 @@ namespace AuditaNET.Forms
 
         /// <summary>
         /// Builds OrigenlabelControl.Text as a comma-separated list of quoted origins, for example
-        /// 'Clientes','Proveedores'. The text is appended to rather than reset, so calling this
-        /// again through a reload repeats the entries.
+        /// 'Clientes','Proveedores'. The text is cleared first, so calling this again through a
+        /// reload does not repeat the entries.
         /// </summary>
         private void LoadUserPermissions()
         {
             try
             {
+                OrigenlabelControl.Text = string.Empty;
                 CLS_PermissionBAL _PBal = new CLS_PermissionBAL();
 
                 if (CurrentSatellite == SatelliteType.AuditaNET)
@@ -623,9 +624,9 @@ namespace AuditaNET.Forms
                     DescargarACBarButtonItem.Visibility = BarItemVisibility.Never;
                     VerPDFBarButtonItem.Visibility = BarItemVisibility.Always;
 
-                    // This appends to the current title, so every call through reloadData adds
-                    // another "SAT".
-                    if (CurrentSatellite == SatelliteType.AuditaNET) this.Text = string.Format("{0} {1}", this.Text, "SAT");
+                    // This appends "SAT" to the current title only when it is not already there,
+                    // so calls through reloadData do not add it again.
+                    if (CurrentSatellite == SatelliteType.AuditaNET && !this.Text.EndsWith(" SAT")) this.Text = string.Format("{0} {1}", this.Text, "SAT");
 
                     // Settings are loaded after the layout and permission steps. If
                     // CurrentSatellite is neither Guardata nor AuditaNET, both CurrentSettings and
