@@ -165,6 +165,7 @@ namespace AuditaNET.Forms
                                 cls_sess_vars.putVar("UUID_FIELD", gMaestraInfo.uuid);
                                 cls_sess_vars.putVar("TOTAL_FIELD", gMaestraInfo.Total.ToString());
                                 base.Close();
+                                return;
                             }
                         }
                         // The search button's handler is gated by bEnableEvents, so the flag is
@@ -229,7 +230,7 @@ namespace AuditaNET.Forms
                     this.bEnableEvents = true;
                     base.Cursor = Cursors.Default;
                     // The selection is cleared whether or not the view succeeded.
-                    this.TempGridCheckMarkSelection.ClearSelection();
+                    this.TempGridCheckMarkSelection?.ClearSelection();
                 }
             }
         }
@@ -281,7 +282,7 @@ namespace AuditaNET.Forms
                 {
                     this.bEnableEvents = true;
                     base.Cursor = Cursors.Default;
-                    this.TempGridCheckMarkSelection.ClearSelection();
+                    this.TempGridCheckMarkSelection?.ClearSelection();
                 }
             }
         }
@@ -345,13 +346,19 @@ namespace AuditaNET.Forms
                         }
                         // The whole id list goes to the report as a single parameter value.
                         list.Add(str);
-                        new CLS_Report
+                        try
                         {
-                            connectionString = CONFIG.SystemConnectionString
-                        }.PerformReport(this.ReportInfo.Id, list, 0);
-                        // The QR rows are removed only after the report has run, because the
-                        // report reads them. If PerformReport throws, this line is skipped.
-                        cls_codebal.DeleteQRCode(num1, str);
+                            new CLS_Report
+                            {
+                                connectionString = CONFIG.SystemConnectionString
+                            }.PerformReport(this.ReportInfo.Id, list, 0);
+                        }
+                        finally
+                        {
+                            // The QR rows are removed only after the report has run, because the
+                            // report reads them. They are removed even if PerformReport throws.
+                            cls_codebal.DeleteQRCode(num1, str);
+                        }
                         this.TempGridCheckMarkSelection.ClearSelection();
                     }
                 }
@@ -486,7 +493,7 @@ namespace AuditaNET.Forms
                 }
                 finally
                 {
-                    TempGridCheckMarkSelection.ClearSelection();
+                    TempGridCheckMarkSelection?.ClearSelection();
                     this.bEnableEvents = true;
                     base.Cursor = Cursors.Default;
                 }
@@ -581,7 +588,7 @@ namespace AuditaNET.Forms
                 }
                 finally
                 {
-                    TempGridCheckMarkSelection.ClearSelection();
+                    TempGridCheckMarkSelection?.ClearSelection();
                     if (this.splashScreenManager1.IsSplashFormVisible)
                     {
                         splashScreenManager1.CloseWaitForm();
@@ -634,6 +641,8 @@ namespace AuditaNET.Forms
                             CrystalDecisions.CrystalReports.Engine.ReportDocument rdNomina = CLS_Report.LoadRPT(rptPathGaudarta, null);
                             int qrCodeType = this.CurrentSatellite == SatelliteType.AuditaNET ? 99 : 98;
 
+                            try
+                            {
                             for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
                             {
                                 this.splashScreenManager1.SetWaitFormDescription($"{i + 1} de {this.TempGridCheckMarkSelection.SelectedCount}");
@@ -683,14 +692,18 @@ namespace AuditaNET.Forms
                                 }
                                 cbarra.DeleteQRCode(qrCodeType, gMaestraInfo.ID);
                             }
-                            // The Crystal documents are closed and disposed only on the success
-                            // path. An exception in the loop leaves them to the garbage collector.
-                            rdGuardata.Close();
-                            rdGuardata.Dispose();
-                            rdGuardata = null;
-                            rdNomina.Close();
-                            rdNomina.Dispose();
-                            rdNomina = null;
+                            }
+                            finally
+                            {
+                                // The Crystal documents are closed and disposed whether or not
+                                // the loop completes.
+                                rdGuardata.Close();
+                                rdGuardata.Dispose();
+                                rdGuardata = null;
+                                rdNomina.Close();
+                                rdNomina.Dispose();
+                                rdNomina = null;
+                            }
                             if (this.splashScreenManager1.IsSplashFormVisible)
                             {
                                 splashScreenManager1.CloseWaitForm();
@@ -713,7 +726,7 @@ namespace AuditaNET.Forms
                 }
                 finally
                 {
-                    TempGridCheckMarkSelection.ClearSelection();
+                    TempGridCheckMarkSelection?.ClearSelection();
                     this.bEnableEvents = true;
                     base.Cursor = Cursors.Default;
                     if (this.splashScreenManager1.IsSplashFormVisible)
