@@ -101,20 +101,19 @@ namespace AuditaNET.Forms
                     f.Filter = "Excel File|*.xls";
                     f.Title = "Exportar Archivo";
                     f.FileName = "ComprobantesImportados.xls";
-                    // The dialog result is not checked. On Cancel the preset
-                    // "ComprobantesImportados.xls" is still in FileName, so the export goes on
-                    // with that name.
-                    f.ShowDialog();
+                    // On Cancel the export does not run and the button is enabled again.
+                    if (f.ShowDialog() != DialogResult.OK)
+                    {
+                        bEnableEvents = true;
+                        return;
+                    }
 
-                    // Se muestra en ventana de cargando cantidades,
-                    this.LoadingSplash.Show();
-                    SetProgramMessage("Obteniendo información");
-
-                    // Once the splash is shown, this return and the other early returns leave it
-                    // showing and leave bEnableEvents false, so later clicks do nothing.
+                    // These early returns happen before the splash is shown and enable the
+                    // button again.
                     if (string.IsNullOrWhiteSpace(f.FileName))
                     {
                         MessageBox.Show("No se asigno un nombre al archivo", "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                        bEnableEvents = true;
                         return;
                     }
 
@@ -124,7 +123,15 @@ namespace AuditaNET.Forms
                         f.FileName = f.FileName + ".xls";
 
                     // VERIFICADOR 
-                    if (autoresConsultados == null) return;
+                    if (autoresConsultados == null)
+                    {
+                        bEnableEvents = true;
+                        return;
+                    }
+
+                    // Se muestra en ventana de cargando cantidades,
+                    this.LoadingSplash.Show();
+                    SetProgramMessage("Obteniendo información");
 
                     // Determines the origins that were selected to be exported
                     string[] TextoOrigenes = Origenlabel.Split(',');
