@@ -211,7 +211,8 @@ namespace AuditaNET.Forms
             }
             if (CurrentSatellite == SatelliteType.AuditaNET)
             {
-                Text = string.Format("{0} {1}", Text, "SAT");
+                if (!Text.EndsWith(" SAT"))
+                    Text = string.Format("{0} {1}", Text, "SAT");
                 CancelarbarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
                 ValidarVsSATBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Always;
                 DesmarcarPolizaBarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
@@ -264,6 +265,7 @@ namespace AuditaNET.Forms
             bEnableEvents = true;
             string mes = MonthComboBoxEdit.SelectedItem.ToString();
             int Año = Convert.ToInt32(AnioSpinEdit.EditValue);
+            OrigenlabelControl.Text = string.Empty;
             xANC110013_Load(this, new EventArgs());
             AnioSpinEdit.EditValue = Año;
             MonthComboBoxEdit.SelectedItem = mes;
