@@ -124,8 +124,8 @@ namespace AuditaNET.Forms
             {
                 DataRow dr = Dt.NewRow();
                 // If any assignment throws, such as a tax total in the XML that is not a number,
-                // the exception is swallowed. The row is still added with only the columns filled
-                // before the failure, so the grid keeps one row per invoice.
+                // the row is marked as not valid. The row is still added with only the columns
+                // filled before the failure, so the grid keeps one row per invoice.
                 try
                 {                    dr["Origen"] = row.Origen;
                     dr["ID"] = row.ID;
@@ -167,7 +167,7 @@ namespace AuditaNET.Forms
                 }
                 catch (Exception)
                 {
-
+                    dr["IsValid"] = false;
                 }
                 Dt.Rows.Add(dr);
             }
@@ -390,11 +390,10 @@ namespace AuditaNET.Forms
                     var RfcEmisor = this.RFCEMISORtextEdit.Text.ToString();
                     var RFCReceptor = this.RFCRECEPTORtextEdit.Text.ToString();
                     var FolioFiscal = this.FOLIOFISCALtextEdit.Text.ToString();
-                    this.ControlsFalse();
-                    // When no projects were loaded, nothing is queried. The controls stay disabled
-                    // by ControlsFalse.
+                    // When no projects were loaded, nothing is queried. The controls stay enabled.
                     if (ProyectcheckedComboBoxEdit.Properties.Items.Count > 0)
                     {
+                        this.ControlsFalse();
                         // An empty selection means all projects, so they are all re-checked before
                         // the text is read.
                         if (string.IsNullOrEmpty(ProyectcheckedComboBoxEdit.Text))
