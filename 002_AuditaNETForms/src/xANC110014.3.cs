@@ -73,7 +73,7 @@ namespace AuditaNET.Forms
 
                                         if (IsSplashVisible && !string.IsNullOrEmpty(gMaestraInfo.XML))
                                         {
-                                            splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i, TempGridCheckMarkSelection.SelectedCount));
+                                            splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i + 1, TempGridCheckMarkSelection.SelectedCount));
                                         }
 
                                         if (IsSplashVisible && !string.IsNullOrEmpty(gMaestraInfo.XML))
@@ -94,9 +94,11 @@ namespace AuditaNET.Forms
 
                                         // The file is named after the UUID, so an existing file
                                         // with the same UUID in that folder is overwritten.
-                                        StreamWriter wr = new StreamWriter(Path.Combine(folderBrowserDialog.SelectedPath, string.Format("{0}.xml", gMaestraInfo.uuid)));
-                                        wr.Write(strXML);
-                                        wr.Close();
+                                        using (StreamWriter wr = new StreamWriter(Path.Combine(folderBrowserDialog.SelectedPath, string.Format("{0}.xml", gMaestraInfo.uuid))))
+                                        {
+                                            wr.Write(strXML);
+                                            wr.Close();
+                                        }
 
                                         //Guarda en bitacora
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.Origen, "");
@@ -210,6 +212,7 @@ namespace AuditaNET.Forms
                                         throw new Exception("No se ha encontrado el reporte.");
                                     }
 
+                                    CrystalDecisions.CrystalReports.Engine.ReportDocument l_objReportDocument = null;
                                     try
                                     {
                                         Hashtable l_objFilters = new Hashtable();
@@ -225,7 +228,7 @@ namespace AuditaNET.Forms
                                             Directory.CreateDirectory(string.Format(@"{0}\RPT\", Application.StartupPath));
                                         }
 
-                                        CrystalDecisions.CrystalReports.Engine.ReportDocument l_objReportDocument = CLS_Report.LoadRPT(
+                                        l_objReportDocument = CLS_Report.LoadRPT(
                                             l_objBAL.GetRPTFilePath(
                                                 string.Format(@"{0}\RPT\", Application.StartupPath),
                                                 l_objReportInfo.Id),
@@ -250,6 +253,7 @@ namespace AuditaNET.Forms
                                         // loads.
                                         l_objReportDocument.Close();
                                         l_objReportDocument.Dispose();
+                                        l_objReportDocument = null;
 
                                         //Guarda en bitacora
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de PDF", string.Format("{0}-{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.Origen, "");
@@ -257,6 +261,11 @@ namespace AuditaNET.Forms
                                     catch (Exception ex)
                                     {
                                         errorMessage = string.Format("La factura con UUID [{0}] no pudo exportarse.\n {1}", gMaestraInfo.uuid, ex.Message);
+                                        if (l_objReportDocument != null)
+                                        {
+                                            l_objReportDocument.Close();
+                                            l_objReportDocument.Dispose();
+                                        }
                                     }
                                 }
                             }
@@ -731,12 +740,12 @@ namespace AuditaNET.Forms
                     m_gMaestraList[i].EstatusSAT = gMaestraInfo.EstatusSAT;
                     m_gMaestraList[i].FechaUltSAT = gMaestraInfo.FechaUltSAT;
 
-                    // The auxiliary list is updated at the same index when it has that many
-                    // entries.
-                    if (m_gMaestraListAux != null && m_gMaestraListAux.Count > i && m_gMaestraListAux[i] != null)
+                    // The auxiliary list entry with the same ID is updated as well.
+                    CLS_gMaestraInfo auxInfo = m_gMaestraListAux != null ? m_gMaestraListAux.Find(x => x != null && x.ID == gMaestraInfo.ID) : null;
+                    if (auxInfo != null)
                     {
-                        m_gMaestraListAux[i].EstatusSAT = gMaestraInfo.EstatusSAT;
-                        m_gMaestraListAux[i].FechaUltSAT = gMaestraInfo.FechaUltSAT;
+                        auxInfo.EstatusSAT = gMaestraInfo.EstatusSAT;
+                        auxInfo.FechaUltSAT = gMaestraInfo.FechaUltSAT;
                     }
 
                     break;
@@ -810,8 +819,10 @@ namespace AuditaNET.Forms
                 {
                     int pagfinal = Convert.ToInt32(UltimaPaglabelControl.Text);
                     // The entered page must lie between 1 and the last page. Text that is not a
-                    // number throws a FormatException before these checks.
-                    int pag = Convert.ToInt32(textEdit1.Text);
+                    // number is treated as page 0.
+                    int pag;
+                    if (!int.TryParse(textEdit1.Text, out pag))
+                        pag = 0;
 
                     if(pag <= 0)
                     {
