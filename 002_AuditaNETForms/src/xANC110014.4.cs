@@ -134,9 +134,9 @@ namespace AuditaNET.Forms
                                 foreach (var item in m_gMaestraList)
                                 {
                                     DataRow dr = dtDataSHeet.NewRow();
-                                    // If any assignment throws, the exception is swallowed and the
-                                    // row is still added, with the fields set before the failure
-                                    // and the rest left at their defaults.
+                                    // If any assignment throws, such as a tax total in the XML
+                                    // that is not a number, the row is marked as not valid. It is
+                                    // still added with the fields set before the failure.
                                     try
                                     {
                                         dr["Origen"] = item.Origen;
@@ -182,6 +182,7 @@ namespace AuditaNET.Forms
                                     }
                                     catch (Exception)
                                     {
+                                        dr["IsValid"] = false;
                                     }
                                     dtDataSHeet.Rows.Add(dr);
                                 }
@@ -237,6 +238,7 @@ namespace AuditaNET.Forms
                                             col.SummaryItem.DisplayFormat = "{0:C}";
                                             col.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum;
 
+                                            ImportGrid1View.CustomUnboundColumnData -= ImportGrid1View_CustomUnboundColumnData;
                                             ImportGrid1View.CustomUnboundColumnData += ImportGrid1View_CustomUnboundColumnData;
 
                                             // The added field names are recorded in
@@ -273,20 +275,19 @@ namespace AuditaNET.Forms
                                             }
                                             else if (item.FieldName.Contains("-IVA") || item.FieldName.Contains("-ISR"))
                                             {
-                                                // This reassigns the shared base index. Any "+IVA"
-                                                // or "+IEPS" column visited after the first "-IVA"
-                                                // or "-ISR" column is placed relative to
-                                                // TotalImpuestosTrasladados instead of ImporteBase.
-                                                visibleindex = ImportGrid1View.Columns["TotalImpuestosTrasladados"].VisibleIndex;
+                                                // Withheld-tax columns use their own base index, so
+                                                // "+IVA" and "+IEPS" columns stay relative to
+                                                // ImporteBase.
+                                                int visibleindex2 = ImportGrid1View.Columns["TotalImpuestosTrasladados"].VisibleIndex;
                                                 if (item.FieldName.Contains("-IVA"))
                                                 {
                                                     visible2 = visible2 + 1;
-                                                    ImportGrid1View.Columns[item.FieldName].VisibleIndex = visibleindex + visible2;
+                                                    ImportGrid1View.Columns[item.FieldName].VisibleIndex = visibleindex2 + visible2;
                                                 }
                                                 if (item.FieldName.Contains("-ISR"))
                                                 {
                                                     visible2 = visible2 + 1;
-                                                    ImportGrid1View.Columns[item.FieldName].VisibleIndex = visibleindex + visible2;
+                                                    ImportGrid1View.Columns[item.FieldName].VisibleIndex = visibleindex2 + visible2;
 
                                                 }
                                             }
