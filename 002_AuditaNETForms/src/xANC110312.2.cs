@@ -250,9 +250,9 @@ namespace AuditaNET.Forms
             catch (Exception ex)
             {
                 // Errors are only shown, never rethrown. The first argument to MessageBox.Show is
-                // the message text and the second is the title, so the dialog shows the method
-                // name as its text and the exception message as its caption.
-                MessageBox.Show("RestoreDevexpressLayout", ex.Message);
+                // the message text and the second is the title, so the dialog shows the exception
+                // message as its text and the method name as its caption.
+                MessageBox.Show(ex.Message, "RestoreDevexpressLayout");
             }
         }
 
