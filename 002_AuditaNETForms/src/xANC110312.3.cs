@@ -380,7 +380,7 @@ namespace AuditaNET.Forms
                         LoadingSplash.Show("Espere un momento", "Cargando comprobantes...");
                         // Form state is copied into locals before the thread starts so the worker
                         // does not read those fields directly. SearchDateRange2 still reads
-                        // valores and two controls directly, though.
+                        // valores directly, though.
                         string origenes = OrigenlabelControl.Text;
                         xANC110012.GeneralSettings CurrentSettings_ = this.CurrentSettings;
                         xANC110012.SatelliteType CurrentSatellite_ = this.CurrentSatellite;
@@ -390,9 +390,11 @@ namespace AuditaNET.Forms
                         // invoices that are not cancelled reach the grid.
                         bool IsCancelledVisible = true;
                         List<CLS_AgrupacionesInfo> AgrupacionesList_ = this.AgrupacionesList;
+                        int ChkRangoFecha_ = UsarRangoFechascheckBox.Checked ? 1 : 0;
+                        string BusquedaPor_ = BusquedaPorcomboBoxEdit.Text.ToUpper();
 
                         this.SetProgramMessage("Cargando comprobantes...");
-                        this.callback2.RunMethod(new Thread(() => this.SearchDateRange2(origenes, AgrupacionesList_, OrigenesConsultados_, CurrentSettings_, fechainicial, fechafinal, CurrentSatellite_, IsCancelledVisible)));
+                        this.callback2.RunMethod(new Thread(() => this.SearchDateRange2(origenes, AgrupacionesList_, OrigenesConsultados_, CurrentSettings_, fechainicial, fechafinal, CurrentSatellite_, IsCancelledVisible, ChkRangoFecha_, BusquedaPor_)));
                     }
 
                 }
@@ -435,7 +437,7 @@ namespace AuditaNET.Forms
             xANC110012.GeneralSettings CurrentSettings,
             string fechainicial, string fechafinal,
              xANC110012.SatelliteType CurrentSatellite,
-             bool IsCancelledVisible)
+             bool IsCancelledVisible, int ChkRangoFecha, string BusquedaPor)
         {
             try
             {
@@ -541,10 +543,8 @@ namespace AuditaNET.Forms
                             htable8.Add("@FFINAL", fechafinal);
                             htable8.Add("@Valores", valores);
                             htable8.Add("@Origen", OGN[i].Replace("'", string.Empty));
-                            // These two parameters read controls directly from the worker thread
-                            // instead of going through captured locals.
-                            htable8.Add("@ChkRangoFecha", UsarRangoFechascheckBox.Checked ? 1 : 0);
-                            htable8.Add("@BusquedaPor", BusquedaPorcomboBoxEdit.Text.ToUpper());
+                            htable8.Add("@ChkRangoFecha", ChkRangoFecha);
+                            htable8.Add("@BusquedaPor", BusquedaPor);
                             htable8.Add("@USR", gUsuario.Iniciales);
                             htable8.Add("@CampoFecha", FieldDate);
 
