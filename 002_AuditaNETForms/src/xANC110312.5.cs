@@ -40,9 +40,8 @@ namespace AuditaNET.Forms
                     if (TempGridCheckMarkSelection != null && TempGridCheckMarkSelection.SelectedCount > 0)
                     {
                         CLS_gMaestraInfo Maestra = new CLS_gMaestraInfo();
-                        // The report layout is chosen once from the first selected row's ORIGEN
-                        // and used for the whole batch, so a mixed selection prints every document
-                        // with that one layout.
+                        // The first selected row's ORIGEN is checked here; each document is later
+                        // printed with the layout that matches its own ORIGEN.
                         Maestra.Origen = ((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0)).Row["ORIGEN"].ToString();
                         CLS_QRCodeBAL QRCodeBAL = new CLS_QRCodeBAL();
                         CLS_gComprobanteInfo Comprobante = new CLS_gComprobanteInfo();
@@ -54,6 +53,8 @@ namespace AuditaNET.Forms
                         if (ReportInfo == null) { throw new Exception("No se ha encontrado el reporte."); }
                         ArrayList ArrayListIds = new ArrayList();
                         string Ids = string.Empty;
+                        string IdsRecibos = string.Empty;
+                        string IdsComprobantes = string.Empty;
                         int id = 0;
                         double nTipoDeCambio = 0;
                         string strVersion = "";
@@ -109,11 +110,13 @@ namespace AuditaNET.Forms
                                 Comprobante = CurrentSettings.ComprobanteBAL.GetEntityObject(Maestra.ID);
                                 // A comprobante without SelloCFD cannot get a QR code, so it is
                                 // counted apart in ErroresPDF and left out of the report.
-                                if (!String.IsNullOrEmpty(Comprobante.SelloCFD))
+                                if (Comprobante != null && !String.IsNullOrEmpty(Comprobante.SelloCFD))
                                 {
 
                                     if (string.IsNullOrEmpty(Ids)) { Ids = Maestra.ID.ToString(); }
                                     else { Ids = string.Format("{0},{1}", Ids, Maestra.ID); }
+                                    if (string.Equals(Maestra.Origen.Trim(), "Recibos de Nómina".Trim())) { IdsRecibos = string.IsNullOrEmpty(IdsRecibos) ? Maestra.ID.ToString() : string.Format("{0},{1}", IdsRecibos, Maestra.ID); }
+                                    else { IdsComprobantes = string.IsNullOrEmpty(IdsComprobantes) ? Maestra.ID.ToString() : string.Format("{0},{1}", IdsComprobantes, Maestra.ID); }
                                     if (Comprobante != null)
                                     {
                                         // The QR code must be stored before the report runs,
@@ -122,7 +125,7 @@ namespace AuditaNET.Forms
                                         QRCodeBAL.BuildAndInsertQRCode(BookId, Maestra.ID, Maestra.Total, Maestra.TipoDeCambio, Maestra.VersionCFDI, Comprobante.SelloCFD, Maestra.RFCEmisor, Maestra.RFCReceptor, Maestra.uuid, 2);
                                     }
                                 }
-                                else if (String.IsNullOrEmpty(Comprobante.SelloCFD))
+                                else if (Comprobante == null || String.IsNullOrEmpty(Comprobante.SelloCFD))
                                 {
                                     ErroresPDF++;
                                 }
@@ -139,7 +142,18 @@ namespace AuditaNET.Forms
                         if (!string.IsNullOrEmpty(Ids))
                         {
                             CLS_Report objCLSReport = new CLS_Report();
-                            objCLSReport.PerformReport(ReportInfo.Id, ArrayListIds, 0);
+                            if (!string.IsNullOrEmpty(IdsRecibos))
+                            {
+                                ReportInfo = ReportBAL.GetReport(CurrentSettings.ReportNamegRecibos);
+                                if (ReportInfo == null) { throw new Exception("No se ha encontrado el reporte."); }
+                                objCLSReport.PerformReport(ReportInfo.Id, new ArrayList { IdsRecibos }, 0);
+                            }
+                            if (!string.IsNullOrEmpty(IdsComprobantes))
+                            {
+                                ReportInfo = ReportBAL.GetReport(CurrentSettings.ReportNamegComprobante);
+                                if (ReportInfo == null) { throw new Exception("No se ha encontrado el reporte."); }
+                                objCLSReport.PerformReport(ReportInfo.Id, new ArrayList { IdsComprobantes }, 0);
+                            }
                             // Runs only after PerformReport returns, with the same joined id list
                             // that was used to insert the codes.
                             QRCodeBAL.DeleteQRCode(BookId, Ids);                                                                          
@@ -204,11 +218,11 @@ namespace AuditaNET.Forms
                         };
                         // The file opens in whatever program Windows associates with its
                         // extension; the UI thread blocks until that program exits.
-                        p.Start();
+                        bool bStarted = p.Start();
                         System.Threading.Thread.Sleep(3000);
                         // WaitForExit is needed so the file is not deleted while the viewer still
                         // has it open.
-                        p.WaitForExit();
+                        if (bStarted) { p.WaitForExit(); }
                         // The extra pause gives the viewer time to release the file before the
                         // delete is tried.
                         System.Threading.Thread.Sleep(3000);
@@ -489,6 +503,8 @@ namespace AuditaNET.Forms
                                 string strvarserie = "";
                                 string strvarfolio = "";
                                 string strVersion = "";
+                                try
+                                {
                                 for (int row = 0; row < TempGridCheckMarkSelection.SelectedCount; row++)
                                 {
                                     int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(row)).Row["ID"].ToString(), out id);
@@ -594,7 +610,7 @@ namespace AuditaNET.Forms
                                                     CLS_FileAttachInfo OFile = new CLS_FileAttachInfo();
                                                     OFile = new CLS_FileAttach().GetFileAttach(Maestra.IdPDF, true);
                                                     // An attachment that cannot be loaded, or that has
-                                                    // Id 0, writes no file and is not counted as a
+                                                    // Id 0, writes no file and is counted as a PDF
                                                     // failure.
                                                     if (OFile != null && OFile.Id > 0)
                                                     {
@@ -604,6 +620,7 @@ namespace AuditaNET.Forms
                                                         // PDF.
                                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.TipoComprobante, "");
                                                     }
+                                                    else { ErroresPDF++; }
                                                 }
                                                 else
                                                 {
@@ -637,14 +654,18 @@ namespace AuditaNET.Forms
                                     }                                   
 
                                 }
-                                // The reports are closed only when the loop finishes normally; an
-                                // exception inside the loop goes straight to the catch.
+                                }
+                                finally
+                                {
+                                // The reports are closed whenever the loop ends, including when an
+                                // exception inside the loop goes on to the catch.
                                 rptFormato1.Close();
                                 rptFormato1.Dispose();
                                 rptFormato1 = null;
                                 rptFormato2.Close();
                                 rptFormato2.Dispose();
                                 rptFormato2 = null;
+                                }
 
 
                                 if (splashScreenManager1.IsSplashFormVisible)
