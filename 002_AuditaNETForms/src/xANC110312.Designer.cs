@@ -48,9 +48,11 @@ namespace AuditaNET.Forms
                                         if (!string.IsNullOrEmpty(contenidoXML))
                                         {
                                             contenidoXML = System.Text.RegularExpressions.Regex.Replace(contenidoXML, @">\s+<", "><", System.Text.RegularExpressions.RegexOptions.None);
-                                            var theFile = new System.IO.StreamWriter(System.IO.Path.Combine(carpeta, string.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(objGuardataInfo, CurrentSettings.OutputNameFormat))));
-                                            theFile.Write(contenidoXML);
-                                            theFile.Close();
+                                            using (var theFile = new System.IO.StreamWriter(System.IO.Path.Combine(carpeta, string.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(objGuardataInfo, CurrentSettings.OutputNameFormat)))))
+                                            {
+                                                theFile.Write(contenidoXML);
+                                                theFile.Close();
+                                            }
                                             LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", objGuardataInfo.Serie, objGuardataInfo.Folio), "", 0, "Descarga OK", objGuardataInfo.Origen, "");
                                         }
                                         else
@@ -78,7 +80,7 @@ namespace AuditaNET.Forms
                 }
                 finally
                 {
-                    TempGridCheckMarkSelection.ClearSelection();
+                    TempGridCheckMarkSelection?.ClearSelection();
                     bEnableEvents = true;
                     this.Cursor = Cursors.Default;
                 }
