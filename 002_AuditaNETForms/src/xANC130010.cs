@@ -48,8 +48,8 @@ namespace AuditaNET.Forms
         /// </summary>
         private string GetPath()
         {
-            // An empty string means the dialog was cancelled or failed. Callers assign the result
-            // straight to their editor, so an empty return replaces whatever path was shown.
+            // An empty string means the dialog was cancelled or failed. Callers keep the path
+            // already shown in their editor when the result is empty.
             try
             {
                 if (this.folderBrowserDialog1.ShowDialog() == DialogResult.OK)
@@ -68,9 +68,8 @@ namespace AuditaNET.Forms
         /// </summary>
         private void LoadConfiguration()
         {
-            // Loading the values and filling the enum combo boxes both happen only inside the null
-            // check. With no stored configuration, the four enum combos have no items and only the
-            // defaults further down are applied.
+            // Loading the values happens only inside the null check. The enum combo boxes are
+            // always filled; with no stored configuration only the defaults further down are applied.
             CLS_GeneralConfig_BAL obj = new CLS_GeneralConfig_BAL();
             this.generalConfig = obj.GetGeneralConfigInfo();
             if (this.generalConfig != null)
@@ -123,6 +122,7 @@ namespace AuditaNET.Forms
                 // so that one option is always selected.
                 if (MostrarImpuestoscheckEdit.Checked && !ImpSumRadioButton.Checked && !impDetRadioButton.Checked)
                     ImpSumRadioButton.Checked = true;
+            }
 
                 // The items are added in Enum.GetNames order, which follows the underlying values.
                 // The SelectedIndex casts below and Enum.Parse on save both assume each enum's
@@ -147,6 +147,8 @@ namespace AuditaNET.Forms
                     RespaldocomboBoxEdit.Properties.Items.Add(item);
                 }
 
+            if (this.generalConfig != null)
+            {
                 // These casts must come after the items are added. Before that, each combo has no
                 // entries to select.
                 DescargacomboBoxEdit.SelectedIndex = (int)this.generalConfig.descargaAutomatica;
@@ -171,12 +173,20 @@ namespace AuditaNET.Forms
             // interval field never stay blank. The interval falls back to "30".
             if (this.TipoFechaComboBoxEdit.SelectedItem == null)
             {
-                this.TipoFechaComboBoxEdit.SelectedItem = 0;
+                this.TipoFechaComboBoxEdit.SelectedIndex = 0;
             }                
             if (this.cbePartDay1.SelectedItem == null)
                 this.cbePartDay1.SelectedItem = 0;
             if (this.cbePartDay2.SelectedItem == null)
                 this.cbePartDay2.SelectedItem = 0;
+            if (this.DescargacomboBoxEdit.SelectedIndex < 0)
+                this.DescargacomboBoxEdit.SelectedIndex = 0;
+            if (this.TipoImportacionComboBoxEdit.SelectedIndex < 0)
+                this.TipoImportacionComboBoxEdit.SelectedIndex = 0;
+            if (this.MonitorComboBoxEdit.SelectedIndex < 0)
+                this.MonitorComboBoxEdit.SelectedIndex = 0;
+            if (this.RespaldocomboBoxEdit.SelectedIndex < 0)
+                this.RespaldocomboBoxEdit.SelectedIndex = 0;
             if (String.IsNullOrEmpty(this.IntervalDayspinEdit1.Text))
                 this.IntervalDayspinEdit1.Text = "30";
             // This is checked separately from the block above, so a missing configuration leaves
@@ -254,24 +264,32 @@ namespace AuditaNET.Forms
         }
         private void FEmitidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            FEmitidasPathbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                FEmitidasPathbuttonEdit.Text = path;
         }
 
         private void FRecibidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            FRecibidasPathbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                FRecibidasPathbuttonEdit.Text = path;
 
         }
 
         private void REmitidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            REmitidasPathbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                REmitidasPathbuttonEdit.Text = path;
 
         }
 
         private void RRecibidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            RRecibidasPathbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                RRecibidasPathbuttonEdit.Text = path;
         }
 
         private void xANC130010_Load(object sender, EventArgs e)
@@ -333,9 +351,10 @@ namespace AuditaNET.Forms
                             "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
                             return;
 
-                    // The password is encrypted right before storing. If EditValue is null, the
-                    // ToString call throws here and the catch reports it before anything is saved.
-                    this.generalConfig.ContrasenaSAT = CLS_Encryption.Encrypt(this.ContrasenaSATtextEdit.EditValue.ToString());
+                    // The password goes in plain text: the configuration's data class encrypts it on
+                    // storing and decrypts it on reading. If EditValue is null, the ToString call
+                    // throws here and the catch reports it before anything is saved.
+                    this.generalConfig.ContrasenaSAT = this.ContrasenaSATtextEdit.EditValue.ToString();
                     this.generalConfig.FolderFacturasEmitidas = FEmitidasPathbuttonEdit.Text;
                     this.generalConfig.FolderFacturasRecibidas = FRecibidasPathbuttonEdit.Text;
                     this.generalConfig.FolderRetencionesEmitidas = REmitidasPathbuttonEdit.Text;
@@ -368,8 +387,8 @@ namespace AuditaNET.Forms
                     // The decimal to int cast truncates toward zero, so 7.8 becomes 7.
                     this.generalConfig.frecuenciaDescarga = (int)FrecuenciaspinEdit.Value;
                     // Enum.Parse receives the combo index as a numeric string. It accepts any
-                    // number, even one with no matching member, so an index of -1 becomes the enum
-                    // value -1 instead of an error.
+                    // number, even one with no matching member; LoadConfiguration selects an entry
+                    // in each combo, so the index is never -1 here.
                     this.generalConfig.descargaAutomatica = (CLS_GeneralConfig_Info.TipoDescarga)Enum.Parse(typeof(CLS_GeneralConfig_Info.TipoDescarga), DescargacomboBoxEdit.SelectedIndex.ToString());
                     this.generalConfig.ImportacionAutomatica = (CLS_GeneralConfig_Info.TipoImportacion)Enum.Parse(typeof(CLS_GeneralConfig_Info.TipoImportacion), TipoImportacionComboBoxEdit.SelectedIndex.ToString());
                     this.generalConfig.MonitorAutomatico = (CLS_GeneralConfig_Info.TipoMonitor)Enum.Parse(typeof(CLS_GeneralConfig_Info.TipoMonitor), MonitorComboBoxEdit.SelectedIndex.ToString());
@@ -410,19 +429,25 @@ namespace AuditaNET.Forms
 
         private void ImportXmlPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            ImportXmlPathbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                ImportXmlPathbuttonEdit.Text = path;
         }
 
         private void ImportProcessedPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            ImportProcessedPathbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                ImportProcessedPathbuttonEdit.Text = path;
         }
 
 
 
         private void ImportErrorPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            ImportErrorPathbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                ImportErrorPathbuttonEdit.Text = path;
         }
 
         private void TipoFechaComboBoxEdit_SelectedIndexChanged(object sender, EventArgs e)
