@@ -80,7 +80,7 @@ namespace AuditaNET.Forms
                     finally
                     {
                         bStart = true;
-                        bEnableEvents = false;
+                        bEnableEvents = true;
                     }
                 }
             }
