@@ -95,9 +95,9 @@ namespace AuditaNET.Forms
                 FormNameBarStaticItem.Caption = this.Name;
                 if (autoImport)
                 {
-                    // Load raises the same Save handler a user click would. That handler always
-                    // sets DialogResult to OK, which closes the window when it is shown as a
-                    // dialog, so automatic import opens, saves and closes with no user input.
+                    // Load raises the same Save handler a user click would. That handler sets
+                    // DialogResult (OK, or Cancel when the import failed), which closes the window
+                    // when it is shown as a dialog, so automatic import opens, saves and closes.
                     this.SavebarButtonItem.PerformClick();
                 }
                 else if (autoImportConstructor){
@@ -114,6 +114,8 @@ namespace AuditaNET.Forms
         /// <param name="e">ItemClickEventArgs</param>
         private void SavebarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
+            int failedRows = 0;
+            Exception importError = null;
             try
             {
                 // With no checked rows nothing is saved. The wait form is not shown, but
@@ -172,6 +174,7 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception)
                             {
+                                failedRows++;
                             
                             }
                         }
@@ -212,6 +215,7 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception)
                             {
+                                failedRows++;
                             
                             }
                         }
@@ -265,14 +269,16 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception)
                             {
+                                failedRows++;
 
                             }
                         }
                     }
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                importError = ex;
              
             }
             
@@ -282,7 +288,17 @@ namespace AuditaNET.Forms
             {
                 this.splashScreenManager1.CloseWaitForm();
             }
-            // The caller always gets OK, whether all, some or none of the rows were saved.
+            if (importError != null)
+            {
+                MessageBox.Show(String.Format("No se pudo completar la importación: {0}", importError.Message), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                this.DialogResult = System.Windows.Forms.DialogResult.Cancel;
+                return;
+            }
+            if (failedRows > 0)
+            {
+                MessageBox.Show(String.Format("{0} registro(s) no se pudieron importar.", failedRows), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+            }
+            // The caller gets OK when the import ran; rows that failed are reported to the user above.
             this.DialogResult = System.Windows.Forms.DialogResult.OK;
         }
         #endregion
