@@ -337,8 +337,12 @@ namespace AuditaNET.Forms
 
         private void GuardarbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
+            int filasFallidas = 0;
+            Exception errorGeneral = null;
             try
             {
+                GuardarbarButtonItem.Enabled = false;
+                gridControl1.Enabled = false;
 
                 // With no ticked rows nothing is saved, but the form still closes with OK.
                 if (TempGridCheckMarkSelection != null && TempGridCheckMarkSelection.SelectedCount > 0)
@@ -366,8 +370,8 @@ namespace AuditaNET.Forms
                         // not change while DoEvents lets the UI run.
                         for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                         {
-                            // A failing row is dropped without notice and the count shown on the
-                            // wait form still moves on.
+                            // A failing row is counted and reported after the import; the count
+                            // shown on the wait form still moves on.
                             try
                             {
                                 splashScreenManager1.SetWaitFormDescription((i + 1) + " de " + TempGridCheckMarkSelection.SelectedCount);
@@ -392,6 +396,7 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception ex)
                             {
+                                filasFallidas++;
                             }
                         }
 
@@ -440,6 +445,7 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception ex)
                             {
+                                filasFallidas++;
                             }
                         }
 
@@ -452,6 +458,7 @@ namespace AuditaNET.Forms
                         }
                         catch (Exception ex)
                         {
+                            errorGeneral = ex;
                         }
                     }
                     else
@@ -485,6 +492,7 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception ex)
                             {
+                                filasFallidas++;
                             }
 
                         }
@@ -496,6 +504,7 @@ namespace AuditaNET.Forms
             }
             catch (Exception ex)
             {
+                errorGeneral = ex;
             }
 
             // Runs after both success and failure, so the wait form is closed even when the outer
@@ -503,9 +512,17 @@ namespace AuditaNET.Forms
             if (splashScreenManager1.IsSplashFormVisible)
                 splashScreenManager1.CloseWaitForm();
 
-            // The dialog returns OK even when nothing was selected or every row failed, so callers
-            // cannot tell from the result whether anything was saved.
-            DialogResult = System.Windows.Forms.DialogResult.OK;
+            GuardarbarButtonItem.Enabled = true;
+            gridControl1.Enabled = true;
+
+            if (errorGeneral != null)
+                MessageBox.Show("No se pudo completar la importación: " + errorGeneral.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            else if (filasFallidas > 0)
+                MessageBox.Show(filasFallidas + " producto(s) no se pudieron importar.", Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+
+            // The dialog returns OK when nothing was selected or only some rows failed; a general
+            // failure returns Abort.
+            DialogResult = errorGeneral == null ? System.Windows.Forms.DialogResult.OK : System.Windows.Forms.DialogResult.Abort;
 
         }
 
