@@ -200,7 +200,7 @@ namespace AuditaNET.Forms
                         }
                     }
 
-                    if (end) break;
+                    if (end || dt.Rows.Count == 0) break;
 
                     TimeSpan span;
                     if ((span = finalDate - initialDate).TotalDays <= 0)
@@ -256,23 +256,38 @@ namespace AuditaNET.Forms
                     watcher.Created += onCreated;
                     watcher.EnableRaisingEvents = true;
 
-                    Parallel.For(0, Comprobantes.Rows.Count, index =>
+                    try
                     {
-                        if (!string.IsNullOrEmpty(Comprobantes.Rows[index]["XML"].ToString()))
+                        Parallel.For(0, Comprobantes.Rows.Count, index =>
                         {
-                            XmlHandler.downloadXML(Comprobantes.Rows[index]["UUID"].ToString(), folder, Comprobantes.Rows[index]["XML"].ToString(), cookie);
-                        }
-                    });
-                    watcher.EnableRaisingEvents = false;
-                    watcher.Created -= onCreated;
+                            if (!string.IsNullOrEmpty(Comprobantes.Rows[index]["XML"].ToString()))
+                            {
+                                XmlHandler.downloadXML(Comprobantes.Rows[index]["UUID"].ToString(), folder, Comprobantes.Rows[index]["XML"].ToString(), cookie);
+                            }
+                        });
+                    }
+                    finally
+                    {
+                        watcher.EnableRaisingEvents = false;
+                        watcher.Created -= onCreated;
+                        watcher.Dispose();
+                    }
                 }
             }
             catch (TimeoutException)
             {
                 authenticate();
             }
-            catch (Exception)
+            catch (AggregateException exc)
             {
+                if (exc.Flatten().InnerExceptions.Any(inner => inner is TimeoutException))
+                    authenticate();
+                else
+                    throw new Exception(string.Format("DownloadComprobantes: {0}", exc.Flatten().InnerExceptions[0].Message));
+            }
+            catch (Exception exc)
+            {
+                throw new Exception(string.Format("DownloadComprobantes: {0}", exc.Message));
             }
         }
 
@@ -406,6 +421,7 @@ namespace AuditaNET.Forms
                     {
                         userName = RFCtextEdit.Text;
                         password = PasstextEdit.Text;
+                        initialDate = DateTime.MinValue;
                         authenticate();
                     }
                     else {
