@@ -69,7 +69,7 @@ namespace AuditaNET.Forms
         {
             try
             {
-                Uri uri = new System.Uri(string.Format(@"https://cfdiau.sat.gob.mx/nidp/app/login?id=SATUPCFDiCon&sid=0&option=credential&sid=0&Ecom_User_ID={0}&Ecom_Password={1}", userName, password));
+                Uri uri = new System.Uri(string.Format(@"https://cfdiau.sat.gob.mx/nidp/app/login?id=SATUPCFDiCon&sid=0&option=credential&sid=0&Ecom_User_ID={0}&Ecom_Password={1}", Uri.EscapeDataString(userName), Uri.EscapeDataString(password)));
 
                 if (!this.splashScreenManager1.IsSplashFormVisible)
                 {
@@ -272,7 +272,7 @@ namespace AuditaNET.Forms
             string dayIdentifier = "ctl00_MainContent_CldFecha_DdlDia";
             string hourIdentifier = "ctl00_MainContent_CldFecha_DdlHora";
             string minuteIdentifier = "ctl00_MainContent_CldFecha_DdlMinuto";
-            string secondIdentifier = "ctl00_MainContent_CldFecha_DdlMinuto";
+            string secondIdentifier = "ctl00_MainContent_CldFecha_DdlSegundo";
 
             string buttonSearchIdentifier = "ctl00_MainContent_BtnBusqueda";
 
@@ -354,7 +354,7 @@ namespace AuditaNET.Forms
                     if (notFound)
                     {
                         MessageBox.Show(string.Format("No se han podido recuperar xml a partir de esta fecha: {0}", initialDate), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                        
+                        exitLoop = true;
                     }
 
                     if (comprobantes.Rows.Count > 0)
@@ -386,7 +386,7 @@ namespace AuditaNET.Forms
                         }
                     }
 
-                    if (exitLoop & notFound)
+                    if (exitLoop || (finalDate - initialDate).TotalSeconds <= 1)
                     {
                         break;
                     }
@@ -439,11 +439,17 @@ namespace AuditaNET.Forms
                     watcher.Created += new FileSystemEventHandler(onCreated);
                     watcher.EnableRaisingEvents = true;
 
-                    xmlH.ParallelDownload(dt, folder, cookie);
+                    try
+                    {
+                        xmlH.ParallelDownload(dt, folder, cookie);
+                    }
+                    finally
+                    {
+                        watcher.EnableRaisingEvents = false;
 
-                    watcher.EnableRaisingEvents = false;
-
-                    watcher.Created -= new FileSystemEventHandler(onCreated);
+                        watcher.Created -= new FileSystemEventHandler(onCreated);
+                        watcher.Dispose();
+                    }
 
                     if (!isBatched) { 
                     
@@ -468,9 +474,9 @@ namespace AuditaNET.Forms
             {
                 authenticate();
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                throw new Exception(string.Format("DownloadComprobantes: {0}", ex.Message));
             }
         }
 
@@ -545,7 +551,7 @@ namespace AuditaNET.Forms
                             {
                                 gMaestra.IsValid = true;
 
-                                if (string.Equals(Comprobantes.Select(string.Format("UUID ='{0}'", gMaestra.uuid.ToUpper().Replace("'", "''")))[0]["Estado"].ToString().ToUpper(), "CANCELADO"))
+                                if (string.Equals(Comprobantes.Select(string.Format("UUID ='{0}'", gMaestra.uuid.ToUpper().Replace("'", "''"))).Select(r => r["Estado"].ToString().ToUpper()).FirstOrDefault(), "CANCELADO"))
                                 {
                                     gMaestra.Cancelado = true;
                                 }
@@ -942,7 +948,7 @@ namespace AuditaNET.Forms
 
                     }
 
-                    if (SATBrowser.Url == new Uri(string.Format(@"https://cfdiau.sat.gob.mx/nidp/app/login?id=SATUPCFDiCon&sid=0&option=credential&sid=0&Ecom_User_ID={0}&Ecom_Password={1}", userName, password)))
+                    if (SATBrowser.Url == new Uri(string.Format(@"https://cfdiau.sat.gob.mx/nidp/app/login?id=SATUPCFDiCon&sid=0&option=credential&sid=0&Ecom_User_ID={0}&Ecom_Password={1}", Uri.EscapeDataString(userName), Uri.EscapeDataString(password))))
                     {
 
                         this.PasstextEdit.Focus();
@@ -1200,9 +1206,13 @@ namespace AuditaNET.Forms
                 }
 
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                if (this.splashScreenManager1.IsSplashFormVisible)
+                {
+                    this.splashScreenManager1.CloseWaitForm();
+                }
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
 
