@@ -684,23 +684,27 @@ namespace AuditaNET.Forms {
                     this.splashScreenManager1.SetWaitFormCaption(string.Format("Descargando {0}...", FechaDeDescarga));
 
                     // The watcher counts created XML files to update the progress text and mark
-                    // rows as downloaded while the parallel download runs.
-                    FileSystemWatcher fw = new FileSystemWatcher { Path = folder, Filter = "*.xml" };
+                    // rows as downloaded; its events run on the form's thread.
+                    FileSystemWatcher fw = new FileSystemWatcher { Path = folder, Filter = "*.xml", SynchronizingObject = this };
                     fw.Created += this.onCreated;
                     fw.EnableRaisingEvents = true;
 
-                    XMLSATHandler xmlHandler = new XMLSATHandler();
-                    xmlHandler.ParallelDownload(dt, folder, cookies);
+                    try {
+                        XMLSATHandler xmlHandler = new XMLSATHandler();
+                        xmlHandler.ParallelDownload(dt, folder, cookies);
 
-                    // Rows without XML after the download are registered from the listing data
-                    // alone (see importFaltantes).
-                    DataRow[] nulls = dt.Select("[XML] is null");
-                    if (nulls != null && nulls.Length > 0) {
-                        this.importFaltantes(nulls);
+                        // Rows without XML after the download are registered from the listing data
+                        // alone (see importFaltantes).
+                        DataRow[] nulls = dt.Select("[XML] is null");
+                        if (nulls != null && nulls.Length > 0) {
+                            this.importFaltantes(nulls);
+                        }
                     }
-
-                    fw.EnableRaisingEvents = false;
-                    fw.Created -= this.onCreated;
+                    finally {
+                        fw.EnableRaisingEvents = false;
+                        fw.Created -= this.onCreated;
+                        fw.Dispose();
+                    }
 
                     int totalComprobantes = 0;
 
@@ -899,7 +903,7 @@ namespace AuditaNET.Forms {
         /// </summary>
         private void importFaltantes() {
             try {
-                if (this.splashScreenManager1.IsSplashFormVisible) {
+                if (!this.splashScreenManager1.IsSplashFormVisible) {
                     this.splashScreenManager1.ShowWaitForm();
                 }
 
@@ -919,11 +923,11 @@ namespace AuditaNET.Forms {
                                 uuid = f["UUID"].ToString(),
                                 RFCEmisor = f["RFC Emisor"].ToString(),
                                 RFCReceptor = f["RFC Receptor"].ToString(),
-                                RazonSocialEmisor = f["UUIRazón Social EmisorD"].ToString(),
+                                RazonSocialEmisor = f["Razón Social Emisor"].ToString(),
                                 RazonSocialReceptor = f["Razón Social Receptor"].ToString(),
                                 FechaFacturacion = Convert.ToDateTime(f["Fecha de Emisión"]),
                                 FechaTimbrado = Convert.ToDateTime(f["Fecha de Timbrado"]),
-                                Total = Convert.ToDouble(f["Total"].ToString().Replace("$", "").Replace(",", ".")),
+                                Total = Convert.ToDouble(f["Total"].ToString().Replace("$", "").Replace(",", "")),
                                 TipoComprobante = f["Tipo Comprobante"].ToString().ToUpper(),
                                 Cancelado = string.Equals(f["Estado"].ToString().ToUpper(), "CANCELADO")
                             };
@@ -1247,6 +1251,7 @@ namespace AuditaNET.Forms {
                     if (this.DowloadCerAndKey(FielInfo) == false){
                         MessageBox.Show("No se pudieron descargar los archivos de FIEL (.cer y .key)");
                         this.Close();
+                        return;
                     }
 
                     this.generalConfig.AutoImmportClient = this.ClientsCheckEdit.Checked;
@@ -1266,9 +1271,11 @@ namespace AuditaNET.Forms {
                     // Emptying the folder before the run keeps files from a previous run out of
                     // the first day's import.
                     if (this.SendedradioButton.Checked) {
+                        Directory.CreateDirectory(generalConfig.FolderFacturasEmitidas);
                         Array.ForEach(Directory.GetFiles(generalConfig.FolderFacturasEmitidas), File.Delete);
                     }
                     else {
+                        Directory.CreateDirectory(generalConfig.FolderFacturasRecibidas);
                         Array.ForEach(Directory.GetFiles(generalConfig.FolderFacturasRecibidas), File.Delete);
                     }
 
