@@ -143,6 +143,11 @@ namespace AuditaNET.Forms
         /// flagged as ready to download.
         /// </summary>
         private bool falloBusquedaBandera;
+        /// <summary>
+        /// Set by import() when writing the day's invoices failed, so the day is not marked
+        /// downloaded.
+        /// </summary>
+        private bool falloImportacion;
         private Uri urlActual;
 
         /// <summary>
@@ -551,6 +556,7 @@ namespace AuditaNET.Forms
                 // remain.
                 do
                 {                    
+                    DateTime inicioVentana = initialDate;
                     // Restarting the timer gives each search its own 10-minute allowance.
                     timer2.Stop();
                     timer2.Enabled = false;
@@ -620,7 +626,12 @@ namespace AuditaNET.Forms
                             resultados.Rows.Clear();
                             presentarNoDescargados = true;
                             SATBrowser.Navigate(SATBrowser.Url);
-                            break;
+                            if (NoDescargados == null)
+                            {
+                                NoDescargados = new List<DateTime>();
+                            }
+                            NoDescargados.Add(initialDate);
+                            return resultados;
                         }
                     }
 
@@ -738,7 +749,8 @@ namespace AuditaNET.Forms
                                 NoDescargados = new List<DateTime>();
                             }
 
-                            NoDescargados.Add(initialDate);
+                            NoDescargados.Add(inicioVentana);
+                            presentarNoDescargados = false;
                         }
 
                         if(resultados.Rows.Count > 0)
@@ -889,6 +901,7 @@ namespace AuditaNET.Forms
                     timer2.Enabled = true;
                     timer2.Start();
 
+                    DateTime inicioVentana = initialDate;
                     satDownloadXtraUserControl1.SetDia("Fecha en proceso Recibidos: " + initialDate.ToShortDateString());
                     satDownloadXtraUserControl1.SetRango("Busqueda: " + initialDate.ToString("HH:mm:ss") + " - " + lastDate.ToString("HH:mm:ss"));
 
@@ -1027,7 +1040,8 @@ namespace AuditaNET.Forms
                                 NoDescargados = new List<DateTime>();
                             }
 
-                            NoDescargados.Add(initialDate);
+                            NoDescargados.Add(inicioVentana);
+                            presentarNoDescargados = false;
                         }
 
                         if (resultados.Rows.Count > 0)
@@ -1149,14 +1163,20 @@ namespace AuditaNET.Forms
                     watcher.EnableRaisingEvents = true;
                     msjDeTrabajo = ProgramMessageBarStaticItem.Caption;
 
-                    DescargaParalela(dt, folder, cookie);
+                    try
+                    {
+                        DescargaParalela(dt, folder, cookie);
+                    }
+                    finally
+                    {
+                        watcher.EnableRaisingEvents = false;
+                        watcher.Created -= onCreated;
+                        watcher.Dispose();
+                    }
 
                     // Rows the portal lists as cancelled. They are written separately by
                     // importFaltantes, because there may be no XML for them.
                     DataRow[] errores = TablaResultados.Select("[Estado] = 'Cancelado'");
-
-                    watcher.EnableRaisingEvents = false;
-                    watcher.Created -= onCreated;
 
                     int TotalComprobantes = 0;
 
@@ -1204,7 +1224,8 @@ namespace AuditaNET.Forms
                             showErrors();
                         }
                         
-                        // Marks the day downloaded with the count from import() and the issue date
+                        // Marks the day downloaded, unless its search timed out or its import
+                        // failed, with the count from import() and the issue date
                         // of the last row. currentDay then moves to the next day.
                         // DocumentCompleted compares it with selectedDays to choose between BUSCAR
                         // and TERMINAR.
@@ -1217,15 +1238,18 @@ namespace AuditaNET.Forms
                                 ultimoComprobante = dt.Rows[dt.Rows.Count - 1]["UUID"].ToString();
                             }
                             
-                            registrosSeleciconados[currentDay].Descargado = true;
-
-                            if (dt.Rows.Count > 0)
+                            if (!falloBusquedaBandera && !falloImportacion)
                             {
-                                registrosSeleciconados[currentDay].FechaUltimoComprobante = Convert.ToDateTime(dt.Rows[dt.Rows.Count - 1]["Fecha de Emisión"]);
-                            }
+                                registrosSeleciconados[currentDay].Descargado = true;
 
-                            registrosSeleciconados[currentDay].TotalComprobantes = TotalComprobantes;
-                            registrosBAL.save(registrosSeleciconados[currentDay]);
+                                if (dt.Rows.Count > 0)
+                                {
+                                    registrosSeleciconados[currentDay].FechaUltimoComprobante = Convert.ToDateTime(dt.Rows[dt.Rows.Count - 1]["Fecha de Emisión"]);
+                                }
+
+                                registrosSeleciconados[currentDay].TotalComprobantes = TotalComprobantes;
+                                registrosBAL.save(registrosSeleciconados[currentDay]);
+                            }
                             Application.DoEvents();
                             currentDay++;
                             downloadFlag = false;                            
@@ -1249,8 +1273,8 @@ namespace AuditaNET.Forms
         }
 
         /// <summary>
-        /// Downloads with up to 10 retries, 6 seconds apart. Each retry empties the download
-        /// folders and resets the progress, so a retry starts from zero files. After the 10th
+        /// Downloads with up to 10 retries, 6 seconds apart. Each retry deletes the files of the
+        /// rows being downloaded and resets the progress, so a retry starts over for them. After the 10th
         /// failure TerminarPorFaltaDeInternet throws, ending the run.
         /// </summary>
         private void DescargaParalela(DataTable dt, string folder, string cookie)
@@ -1286,11 +1310,11 @@ namespace AuditaNET.Forms
                     System.Threading.Thread.Sleep(6000);
                     if (SendedCheckEdit.Checked)
                     {
-                        Array.ForEach(Directory.GetFiles(generalConfig.FolderFacturasEmitidas), File.Delete);
+                        Array.ForEach(Directory.GetFiles(generalConfig.FolderFacturasEmitidas), f => BorrarSiEsDelLote(f, dt));
                     }
                     if (ReceivedCheckEdit2.Checked)
                     {
-                        Array.ForEach(Directory.GetFiles(generalConfig.FolderFacturasRecibidas), File.Delete);
+                        Array.ForEach(Directory.GetFiles(generalConfig.FolderFacturasRecibidas), f => BorrarSiEsDelLote(f, dt));
                     }
                     satDownloadXtraUserControl1.InicializarProgressDescarga();
                     satDownloadXtraUserControl1.SetMaximoDescarga(dt.Rows.Count);
@@ -1307,6 +1331,20 @@ namespace AuditaNET.Forms
         }
 
         /// <summary>
+        /// Deletes the file when its name, up to the first dot, is the UUID of a row in dt.
+        /// </summary>
+        private void BorrarSiEsDelLote(string ruta, DataTable dt)
+        {
+            string nombre = Path.GetFileName(ruta);
+            int punto = nombre.IndexOf('.');
+            string uuid = punto > 0 ? nombre.Substring(0, punto) : nombre;
+            if (dt.AsEnumerable().Any(r => string.Equals(r["UUID"].ToString(), uuid, StringComparison.OrdinalIgnoreCase)))
+            {
+                File.Delete(ruta);
+            }
+        }
+
+        /// <summary>
         /// Imports every XML in the folder for the current day and buffers all inserts in schema
         /// tables, which are written in one Processdts call at the end. The folder is always
         /// emptied afterwards, even on failure, so the next day starts with no files.
@@ -1319,6 +1357,7 @@ namespace AuditaNET.Forms
             timer2.Stop();
             timer2.Enabled = false;
             totalComprobantes = 0;
+            falloImportacion = false;
 
             if (!string.IsNullOrEmpty(folder))
             {
@@ -1500,6 +1539,7 @@ namespace AuditaNET.Forms
                 }
                 catch (Exception ex)
                 {
+                    falloImportacion = true;
                     MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 }
                 finally
@@ -1640,9 +1680,9 @@ namespace AuditaNET.Forms
                             factura.XML = " ";
                             factura.Mes = getMonthName(fecha.Month);
                             factura.Año = fecha.Year;
-                            // The comparison uses the issuer's business name against the company
+                            // The comparison uses the issuer's RFC against the company
                             // RFC.
-                            factura.Origen = (string.Equals(factura.RazonSocialEmisor, RFCtextEdit.EditValue.ToString().ToUpper())) ? "Clientes" : "Proveedores";
+                            factura.Origen = (string.Equals(factura.RFCEmisor.ToUpper(), RFCtextEdit.EditValue.ToString().ToUpper())) ? "Clientes" : "Proveedores";
                             // New rows go into the unclassified group for their origin and voucher
                             // type.
                             factura.AgrupacionId = agrupacionesBAL.GetAgrupacionSinClasificar(factura.Origen, factura.TipoComprobante).Id;
