@@ -266,7 +266,7 @@ namespace AuditaNET.Forms
                         webBrowser1.Document.GetElementById(endminuteBusqueda).SetAttribute("value", end.Minute.ToString("D2"));
                         webBrowser1.Document.GetElementById(endsecondBusqueda).SetAttribute("value", end.Second.ToString("D2"));
 
-                        if (ComplementocomboBox.Text != "" && ComplementocomboBox.SelectedValue != null || ComplementocomboBox.SelectedValue.ToString() != "0")
+                        if (ComplementocomboBox.Text != "" && ComplementocomboBox.SelectedValue != null && ComplementocomboBox.SelectedValue.ToString() != "0")
                         {
                             webBrowser1.Document.GetElementById(complemento).SetAttribute("value", ComplementocomboBox.SelectedValue.ToString());
                         }
@@ -277,10 +277,11 @@ namespace AuditaNET.Forms
                         while (true)
                         {//tratando de forzar a que espere hasta que se cargue una de esas dos cosas
                             Application.DoEvents();
+                            n++;
                             HtmlElement panelOk = webBrowser1.Document.GetElementById(updPanelDesabilitado);
                             HtmlElement noResul = webBrowser1.Document.GetElementById(noResult);
-                            // n counts only polls where both panels exist. A page that never
-                            // renders them keeps this loop waiting.
+                            // n counts every poll, so a page that never renders both panels
+                            // still reaches the limit below.
                             if (panelOk != null && noResul != null)
                             {
                                 // Success means the no-results panel is shown, or the progress
@@ -292,7 +293,6 @@ namespace AuditaNET.Forms
                                     cargado = true;
                                     break;
                                 }
-                                n++;
                             }
                             // The loop is abandoned after 100000 counted polls. cargado then stays
                             // false.
@@ -388,14 +388,34 @@ namespace AuditaNET.Forms
                                 CLS_SATBot.GetgMaestraInfoFromData(ObjMaes, dtr, gInfo, objcompInfo);
                             }
                         }
-                        catch (Exception)
-                        { }
+                        catch (Exception conError)
+                        {
+                            try
+                            {
+                                //registramos en bitacora lo que no se pudo descargar
+                                CLS_Bitacora_BAL BitaBal = new CLS_Bitacora_BAL();
+                                CLS_BitacoraInfo BitaInfo = new CLS_BitacoraInfo();
+                                BitaInfo.FileName = dtr["UUID"].ToString() + ".xml";
+                                BitaInfo.FechaImportacion = DateTime.Now;
+                                BitaInfo.XML = "";
+                                BitaInfo.FullFileName = dtr["XML"].ToString();
+                                BitaInfo.Origen = "Descarga";
+                                BitaInfo.FechaDeEvento = DateTime.Now;
+                                BitaInfo.Usuario = gUsuario.Login;
+                                BitaInfo.Evento = "Descarga";
+                                BitaInfo.Message = conError.Message;
+                                BitaBal.Save(BitaInfo);
+                            }
+                            catch (Exception)
+                            { }
+                        }
 
                     }
                 }
             }
-            catch (Exception)
+            catch (Exception conError)
             {
+                MessageBox.Show(conError.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
 
@@ -428,10 +448,14 @@ namespace AuditaNET.Forms
                             int pTo = tds[0].GetElementsByTagName("img")["BtnDescarga"].OuterHtml.IndexOf("','");
                             ndr[1] = "https://portalcfdi.facturaelectronica.sat.gob.mx/" + tds[0].GetElementsByTagName("img")["BtnDescarga"].OuterHtml.Substring(pFrom, pTo - pFrom);
                         }
-                        // Cell i-1 fills column i. Column 0, Status, is never set here, and column
-                        // 1 holds the link built above.
+                        // Cell i-1 fills column i. Column 0, Status, is never set here, column 1
+                        // holds the link built above, and filling stops at Importado.
                         for (int i = 2; i < dt.Columns.Count; i++)
                         {
+                            if (dt.Columns[i].DataType == typeof(bool))
+                            {
+                                break;
+                            }
                             // Amounts lose their "$" and thousands commas before converting. For
                             // example, "$1,234.50" becomes 1234.50.
                             if (tds[i - 1].InnerText != null && tds[i - 1].InnerText.Contains("$"))
