@@ -175,9 +175,9 @@ namespace AuditaNET.Forms
             string verificarTablaAudaUserSerie = verificarTablas.GetHeaderTableName("Aud_UserSerie");
             string verificarTablaAudUserSucursal = verificarTablas.GetHeaderTableName("Aud_UserSucursal");
 
-            // The screen opens for editing if either table name is found. If both lookups come
-            // back empty, the buttons are disabled.
-            if (!string.IsNullOrEmpty(verificarTablaAudaUserSerie) || (!string.IsNullOrEmpty(verificarTablaAudUserSucursal)))
+            // The screen opens for editing only if both table names are found. If either lookup
+            // comes back empty, the buttons are disabled.
+            if (!string.IsNullOrEmpty(verificarTablaAudaUserSerie) && (!string.IsNullOrEmpty(verificarTablaAudUserSucursal)))
             {
                 //paso 2:Verificar que el usuario sea administrador
                 if (UserIsAdmin())
