@@ -1248,7 +1248,7 @@ namespace AuditaNET.Forms
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(fileNameWithPath, FileInfo.FileData);
 
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", gMaestraInfo.Serie + gMaestraInfo.Folio + ".xml", "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", gMaestraInfo.Serie + gMaestraInfo.Folio + ".PDF", "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                     }
                                 }
                                 else
