@@ -281,13 +281,13 @@ namespace AuditaNET.Forms
 
         private void LoadCFDIs(int _anio, string _mes, int _mesNumero, string _origen, bool _showCancelled, CLS_gMaestraInfo.FieldNames _FieldsMaestra, CLS_Pago.FieldNames _FieldsPago, CLS_DoctoRelacionado.FieldNames _FieldsDocto, CLS_gComprobanteInfo.FieldNames _FieldsComprobante, CLS_ReportInfo _ReportInfo, CLS_ReportBAL _ReportBAL, CLS_gMaestraBAL _m_gMaestraBAL, CLS_ComplementosPagosBAL _PagosBAL, string _ReportNameGenericPayments)
         {
-            // The connection is opened outside the try, so an open failure goes straight to the
-            // caller and the splash and event lock are never touched. Each BAL query below takes
+            // The connection is opened inside the try, so an open failure is reported through the
+            // message callback. Each BAL query below takes
             // it by ref and reuses the same open connection.
             SqlConnection cnBook = new SqlConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_BOOK);
-            cnBook.Open();
             try
             {
+                cnBook.Open();
                 Stopwatch myLoadTime = new Stopwatch();
                 myLoadTime.Start();
 
@@ -434,18 +434,23 @@ namespace AuditaNET.Forms
                     this.SetProgramMessage(@"Cargando información");
 
                     //IDX: [IC00004399]
-                    TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
+                    if (TempGridCheckMarkSelection == null)
+                        TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
 
                     FormNameBarStaticItem.Caption = this.Name;
                     loadActualDate();
                     ActDesButton();
                     new CLS_xtraGridControl().RestoreDevexpressLayout(base.Name, ((int)CurrentSatellite).ToString(), ImportGrid1View);
 
+                    OrigenlabelControl.Text = string.Empty;
                     LoadUserPermissions();
 
-                    CallBack = new CLS_BackgroundCallBack();
-                    CallBack.GralCallBack += new System.EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
-                    LoadingSplash = new CTRL_LoadingSplash(this);
+                    if (CallBack == null)
+                    {
+                        CallBack = new CLS_BackgroundCallBack();
+                        CallBack.GralCallBack += new System.EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
+                        LoadingSplash = new CTRL_LoadingSplash(this);
+                    }
 
                     if (CurrentSatellite == SatelliteType.Guardata)
                     {
@@ -576,10 +581,12 @@ namespace AuditaNET.Forms
 
                     // The data load runs on its own thread through CallBack. This handler returns
                     // before the grid is filled.
+                    bEnableEvents = false;
                     CallBack.RunMethod(new Thread(() => LoadCFDIs(anio, mes, _mesNumero, origen, showCancelled, _FieldsMaestra, _FieldsPago, _FieldsDocto, _FieldsComprobante, _ReportInfo, _ReportBAL, _m_gMaestraBAL, _PagosBAL, _ReportNameGenericPayments)));
                 }
                 catch (Exception ex)
                 {
+                    bEnableEvents = true;
                     MessageBox.Show(@"SearchSimpleButton_Click: " + ex.Message, @"Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 }
             }
@@ -783,9 +790,14 @@ namespace AuditaNET.Forms
                             myQRCodeBAL.BuildAndInsertQRCode(myQRCodeTableId, myMaestraInfo.ID, myMaestraInfo.Total, myMaestraInfo.TipoDeCambio, myMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, myMaestraInfo.RFCEmisor, myMaestraInfo.RFCReceptor, myMaestraInfo.uuid, 2);
                         }
 
-                        myReport.PerformReport(myReportBal.Id, myParameters, 0);
-
-                        myQRCodeBAL.DeleteQRCode(myQRCodeTableId, myMaestraInfo.ID);
+                        try
+                        {
+                            myReport.PerformReport(myReportBal.Id, myParameters, 0);
+                        }
+                        finally
+                        {
+                            myQRCodeBAL.DeleteQRCode(myQRCodeTableId, myMaestraInfo.ID);
+                        }
 
                         TempGridCheckMarkSelection.ClearSelection();
                     }
@@ -943,6 +955,8 @@ namespace AuditaNET.Forms
                             // documents are closed after the loop.
                             ReportDocument rd_Recibo = CLS_Report.LoadRPT(RPTpathRecibo, null);
                             ReportDocument rd_Comrpbante = CLS_Report.LoadRPT(RPTpathComprobante, null);
+                            try
+                            {
 
 
                             //for function - descargar pdf
@@ -979,6 +993,8 @@ namespace AuditaNET.Forms
                                     myQrCodeBAL.BuildAndInsertQRCode(myQRCodeTableId, myMaestraInfo.ID, myMaestraInfo.Total, myMaestraInfo.TipoDeCambio, myMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, myMaestraInfo.RFCEmisor, myMaestraInfo.RFCReceptor, myMaestraInfo.uuid, 2);
                                 }
 
+                                try
+                                {
                                 if (myMaestraInfo.IdPDF > 0)
                                 {
                                     CLS_FileAttachInfo myFileInfo = new CLS_FileAttachInfo();
@@ -1008,9 +1024,16 @@ namespace AuditaNET.Forms
                                     report.SetParameterValue("@gMaestraIds", myMaestraInfo.ID.ToString());
                                     report.ExportToDisk(ExportFormatType.PortableDocFormat, myPDFFilePath);
                                 }
+                                }
+                                finally
+                                {
                                 //Eliminando los QRCodes
                                 myQrCodeBAL.DeleteQRCode(myQRCodeTableId, myMaestraInfo.ID);
+                                }
                             }
+                            }
+                            finally
+                            {
                             rd_Recibo.Close();
                             rd_Recibo.Dispose();
                             rd_Recibo = null;
@@ -1018,6 +1041,7 @@ namespace AuditaNET.Forms
                             rd_Comrpbante.Close();
                             rd_Comrpbante.Dispose();
                             rd_Comrpbante = null;
+                            }
 
                             if (splashScreenManager1.IsSplashFormVisible)
                                 splashScreenManager1.CloseWaitForm();
