@@ -309,9 +309,9 @@ namespace AuditaNET.Forms
 			// steps below run on the same connection. It is closed in finally even when a step
 			// throws.
 			SqlConnection conn = new SqlConnection(CONFIG.CONN_STRING_BOOK);
-			conn.Open();
 			try
 			{
+				conn.Open();
 				Stopwatch sw = new Stopwatch();
 				sw.Start();
 				// LOADGRID with a null table clears the grid before loading. WAITGRID sets
@@ -733,9 +733,15 @@ namespace AuditaNET.Forms
 								temp.SelloCFD, gMInfo.RFCEmisor, gMInfo.RFCReceptor, gMInfo.uuid, 2);
 
 						// The QR code has to be inserted before the report runs and removed after
-						// it. If the report throws, the delete is skipped.
-						report.PerformReport(rInfo.Id, invokeValues);
-						qRCodeBAL.DeleteQRCode(satellite, gMInfo.ID);
+						// it. The delete runs even if the report throws.
+						try
+						{
+							report.PerformReport(rInfo.Id, invokeValues);
+						}
+						finally
+						{
+							qRCodeBAL.DeleteQRCode(satellite, gMInfo.ID);
+						}
 
 						TempGridCheckMarkSelection.ClearSelection();
 					}
@@ -853,6 +859,8 @@ namespace AuditaNET.Forms
 							// @gMaestraIds parameter changes per export.
 							ReportDocument rDocR = CLS_Report.LoadRPT(pathF, null);
 							ReportDocument rDocF = CLS_Report.LoadRPT(pathR, null);
+							try
+							{
 
 							for (int c = 0; c < TempGridCheckMarkSelection.SelectedCount; c++)
 							{
@@ -905,8 +913,12 @@ namespace AuditaNET.Forms
 								// attachment or from the report.
 								qRCodeBAL.DeleteQRCode(satellite, gInfo.ID);
 							}
-							rDocF.Close(); rDocF.Dispose(); rDocF = null;
-							rDocR.Close(); rDocR.Dispose(); rDocR = null;
+							}
+							finally
+							{
+								rDocF.Close(); rDocF.Dispose(); rDocF = null;
+								rDocR.Close(); rDocR.Dispose(); rDocR = null;
+							}
 
 							if (splashScreenManager1.IsSplashFormVisible)
 							{ splashScreenManager1.CloseWaitForm(); }
