@@ -521,12 +521,12 @@ namespace AuditaNET.Forms
                                     }
 
                                     // For PPD invoices, the paid amount is the invoice total
-                                    // whenever the credit notes are equal to or larger than the
-                                    // payment receipts. Otherwise it is receipts plus notes. ERP
+                                    // whenever the credit notes are larger than the payment
+                                    // receipts. Otherwise it is receipts plus notes. ERP
                                     // payments are shown in their own column but never count
                                     // toward this figure. Example: Total 1000, receipts 300 and
                                     // notes 100 give TotalPagado 400, Pagado false and Saldo 600.
-                                    TotalPagado = PagosNC >= PagosSAT ? Convert.ToDecimal(row["Total"].ToString()) : (PagosSAT + PagosNC);
+                                    TotalPagado = PagosNC > PagosSAT ? Convert.ToDecimal(row["Total"].ToString()) : (PagosSAT + PagosNC);
 
                                     // An invoice is settled when the amount counted as paid
                                     // reaches or passes the invoice total. A difference of a
