@@ -483,8 +483,8 @@ namespace AuditaNET.Forms
                                         // in Load from the active satellite's general
                                         // configuration.
                                         objWriter = new StreamWriter(Path.Combine(origin, String.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(Maestra, this.OutputNameFormat))));
-                                        objWriter.Write(CleanedXmlString);
-                                        objWriter.Close();
+                                        using (objWriter)
+                                            objWriter.Write(CleanedXmlString);
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", String.Format("{0}-{1}.xml", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.Origen, "");
                                     }
                                     catch (Exception ex)
@@ -555,9 +555,11 @@ namespace AuditaNET.Forms
                             String reportPath = reportBAL.GetRPTFilePath(Path.Combine(Application.StartupPath, "RPT"), reportInfo.Id);
                             // Both reports are loaded once before the loop and reused for every
                             // record, with only @gMaestraIds changed each time. They are closed
-                            // after the loop, so an exception inside the loop skips that close.
+                            // after the loop, even when an exception occurs inside the loop.
                             ReportDocument repPayments = CLS_Report.LoadRPT(reportPathRecibo, null);
                             ReportDocument rep = CLS_Report.LoadRPT(reportPath, null);
+                            try
+                            {
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
                                 // The progress text is 1-based: the third of five records shows "3
@@ -613,13 +615,16 @@ namespace AuditaNET.Forms
                                 // from an attachment or from the report export.
                                 cbql.DeleteQRCode(idSatelite, Maestra.ID);
                             }
-
+                            }
+                            finally
+                            {
                             repPayments.Close();
                             repPayments.Dispose();
                             repPayments = null;
                             rep.Close();
                             rep.Dispose();
                             rep = null;
+                            }
 
                             if (splashScreenManager1.IsSplashFormVisible)
                             {
