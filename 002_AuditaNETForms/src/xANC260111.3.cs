@@ -424,6 +424,11 @@ namespace AuditaNET.Forms
                     string FinalFileName = this.CreateNameAndSelectPathFile();
                     if (!string.IsNullOrWhiteSpace(FinalFileName))
                         CallBack.RunMethod(new System.Threading.Thread(() => ExportToExcel(CallBack, Mes, Anio, FirstDate, LastDate, FinalFileName)));
+                    else
+                    {
+                        bEnableEvents = true;
+                        this.Cursor = Cursors.Default;
+                    }
                 }
                 else
                 {
@@ -432,8 +437,9 @@ namespace AuditaNET.Forms
             }
             catch (Exception E)
             {
-                // The guard and cursor are reset here only when setting up the export fails. The
-                // export itself runs on the background thread through CallBack.
+                // The guard and cursor are reset here when setting up the export fails, and above
+                // when the dialog is cancelled. The export itself runs on the background thread
+                // through CallBack.
                 bEnableEvents = true;
                 this.SetProgramMessage("");
                 this.Cursor = Cursors.Default;
@@ -565,9 +571,9 @@ namespace AuditaNET.Forms
                 }
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "PROGRESS", StrValue = "Guardando Información" });
-                // The file is always saved in the Excel 97 (.xls) format, whatever extension was
-                // chosen in the dialog.
-                workbook.SaveAs(FinalFileName, SpreadsheetGear.FileFormat.Excel8);
+                // The file is saved in the Open XML (.xlsx) format when that extension was chosen
+                // in the dialog, and in the Excel 97 (.xls) format otherwise.
+                workbook.SaveAs(FinalFileName, FinalFileName.EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase) ? SpreadsheetGear.FileFormat.OpenXMLWorkbook : SpreadsheetGear.FileFormat.Excel8);
                 workbook.Close();
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
 
@@ -585,6 +591,7 @@ namespace AuditaNET.Forms
                         {
                         }
                     }
+                    MessageBox.Show(msj, "Información");
                 }
             }
             catch (Exception E)
