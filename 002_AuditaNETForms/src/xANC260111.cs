@@ -286,23 +286,23 @@ namespace AuditaNET.Forms
                 ExportarZalbenobarButtonItem.Enabled = false;
                 if (string.Equals(tipoComprobante, "INGRESO"))
                 {
-                    // "INGRESO" uses "Factura11.xml" seeded from FacturaEgreso. Other types use
-                    // the same path, so whichever branch runs first decides the file's contents.
+                    // "INGRESO" uses "Factura11.xml" seeded from FacturaIngreso. Other types use
+                    // "Factura1.xml" seeded from FacturaEgreso.
                     if (!File.Exists(pathFacturaIngreso11))
                     {
-                        xmlDoc.LoadXml(Properties.Resources.FacturaEgreso);
+                        xmlDoc.LoadXml(Properties.Resources.FacturaIngreso);
                         xmlDoc.Save(pathFacturaIngreso11);
                     }
                     ImportGrid1View.RestoreLayoutFromXml(pathFacturaIngreso11);
                 }
                 else
                 {
-                    if (!File.Exists(pathFacturaIngreso33))
+                    if (!File.Exists(pathFacturaEgreso))
                     {
-                        xmlDoc.LoadXml(Properties.Resources.FacturaIngreso);
-                        xmlDoc.Save(pathFacturaIngreso33);
+                        xmlDoc.LoadXml(Properties.Resources.FacturaEgreso);
+                        xmlDoc.Save(pathFacturaEgreso);
                     }
-                    ImportGrid1View.RestoreLayoutFromXml(pathFacturaIngreso33);
+                    ImportGrid1View.RestoreLayoutFromXml(pathFacturaEgreso);
                 }
             }
         }
