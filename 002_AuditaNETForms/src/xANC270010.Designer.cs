@@ -78,7 +78,7 @@ namespace AuditaNET.Forms
         }
         private void ExportToExceltoPdf(string FileName, DevExpress.XtraGrid.Views.Grid.GridView DataView, DevExpress.XtraGrid.GridControl GridC, bool AutoSize)
         {
-            string extension = new System.IO.FileInfo(FileName).Extension;
+            string extension = new System.IO.FileInfo(FileName).Extension.ToLowerInvariant();
 
             DataView.OptionsPrint.PrintFooter = false;
             DataView.OptionsPrint.UsePrintStyles = false;
@@ -95,6 +95,8 @@ namespace AuditaNET.Forms
 
 
 
+            try
+            {
             switch (extension)
             {
                 case ".xls":
@@ -108,6 +110,13 @@ namespace AuditaNET.Forms
                     break;
                 default:
                     break;
+            }
+            }
+            catch (System.IO.IOException)
+            {
+                System.Windows.Forms.MessageBox.Show("El archivo no se pudo guardar." + System.Environment.NewLine + System.Environment.NewLine + "Path: " + FileName,
+                    "Error!", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
+                return;
             }
 
 
@@ -130,6 +139,7 @@ namespace AuditaNET.Forms
             {
                 System.Windows.Forms.MessageBox.Show("El archivo no se pudo guardar." + System.Environment.NewLine + System.Environment.NewLine + "Path: " + FileName,
                     "Error!", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
+                return;
             }
 
             System.Windows.Forms.MessageBox.Show("Exportación Terminada", "Exportación",
