@@ -547,10 +547,19 @@ namespace AuditaNET.Forms
                             // The payroll default is taken from the embedded "Recibo" resource
                             // instead of the designer layout. It is loaded into the view first and
                             // then saved under the payroll key.
-                            System.IO.MemoryStream ms = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(Resources.Recibo));
-                            ms.Seek(0, SeekOrigin.Begin);
-                            this.ImportGrid1View.RestoreLayoutFromStream(ms);
-                            xtraGridControl.SaveDevexpressLayout(this.GetNameLayout("Recibos de Nómina"), this.ImportGrid1View);
+                            string origenPrevio = this.OrigenSeleccionado;
+                            this.OrigenSeleccionado = "Recibos de Nómina".Trim();
+                            try
+                            {
+                                System.IO.MemoryStream ms = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(Resources.Recibo));
+                                ms.Seek(0, SeekOrigin.Begin);
+                                this.ImportGrid1View.RestoreLayoutFromStream(ms);
+                                xtraGridControl.SaveDevexpressLayout(this.GetNameLayout("Recibos de Nómina"), this.ImportGrid1View);
+                            }
+                            finally
+                            {
+                                this.OrigenSeleccionado = origenPrevio;
+                            }
                         }
 
                         // The view always starts with the customer layout, which matches the
@@ -834,7 +843,7 @@ namespace AuditaNET.Forms
                                 }
                                 else if (string.Compare(row.Origen.Trim(), "Recibos de Nómina".Trim(), true) == 0 && string.Compare(row.TipoComprobante, "egreso", true) == 0)
                                 {
-                                    row.Total = (row.Total * row.TipoDeCambio) * -1;
+                                    row.Total = row.Total < 0 ? (row.Total * row.TipoDeCambio) : (row.Total * row.TipoDeCambio) * -1;
                                 }
                                 else
                                 {
@@ -1005,7 +1014,7 @@ namespace AuditaNET.Forms
                         if (ObjComprobanteInfo != null)
                         {
                             // The QR code is inserted only for the duration of the report run and
-                            // removed right after it. If the report throws, the delete is skipped.
+                            // removed right after it. The delete also runs when the report throws.
                             oQRCodeBAL.BuildAndInsertQRCode(
                                 satelliteId,
                                 ObjgMaestraInfo.ID,
@@ -1018,10 +1027,16 @@ namespace AuditaNET.Forms
                                 ObjgMaestraInfo.uuid,
                                 2);
                         }
-                        //performReport
-                        reportTo.PerformReport(reportInfo.Id, whereid, 0);
-                        //borrar el qr-code
-                        oQRCodeBAL.DeleteQRCode(satelliteId, ObjgMaestraInfo.ID);
+                        try
+                        {
+                            //performReport
+                            reportTo.PerformReport(reportInfo.Id, whereid, 0);
+                        }
+                        finally
+                        {
+                            //borrar el qr-code
+                            oQRCodeBAL.DeleteQRCode(satelliteId, ObjgMaestraInfo.ID);
+                        }
                         TempGridCheckMarkSelection.ClearSelection();
                     }
                 }
@@ -1081,9 +1096,10 @@ namespace AuditaNET.Forms
                                         xmlFile = Regex.Replace(xmlFile, @">\s+<", "><");
                                         // An existing file with the same output name is
                                         // overwritten.
-                                        StreamWriter sw = new StreamWriter(System.IO.Path.Combine(path, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(eObjectInfo, this.OutputNameFormat))));
-                                        sw.Write(xmlFile);
-                                        sw.Close();
+                                        using (StreamWriter sw = new StreamWriter(System.IO.Path.Combine(path, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(eObjectInfo, this.OutputNameFormat)))))
+                                        {
+                                            sw.Write(xmlFile);
+                                        }
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", eObjectInfo.Serie, eObjectInfo.Folio), "", 0, "Descarga OK", eObjectInfo.Origen, "");
                                     }
                                     catch (Exception exData)
@@ -1165,7 +1181,7 @@ namespace AuditaNET.Forms
                                     if (ObjFileAttachInfo != null && ObjFileAttachInfo.Id > 0)
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(FilePDFToWrite, ObjFileAttachInfo.FileData);
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", eObjectInfo.Serie, eObjectInfo.Folio), "", 0, "Descarga OK", eObjectInfo.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", eObjectInfo.Serie, eObjectInfo.Folio), "", 0, "Descarga OK", eObjectInfo.Origen, "");
                                     }
                                 }
                                 else
