@@ -48,6 +48,7 @@ namespace AuditaNET.Forms
         /// progress text.
         /// </summary>
         private int ArchivosDescargables;
+        private readonly object onCreatedLock = new object();
         private int idComprobanteGuardado;
         private double ivaTotal;
         private CLS_GeneralConfig_Info generalConfigInfo;
@@ -118,20 +119,30 @@ namespace AuditaNET.Forms
                         // This counts the rows that carry a download reference. It is the
                         // denominator shown in the progress text, for example "3 de 12
                         // Comprobantes".
-                        DataRow[] ArchivoDescargables = dt.Select("XML is not null or XML <> ''", "", DataViewRowState.CurrentRows);
+                        DataRow[] ArchivoDescargables = dt.Select("XML is not null and XML <> ''", "", DataViewRowState.CurrentRows);
                         if (ArchivoDescargables != null)
                             this.ArchivosDescargables = ArchivoDescargables.Length;
                         XMLSATHandler sATHandler = new XMLSATHandler();
-                        sATHandler.ParallelDownload(dt, folder, cookie);
-                        watcher.EnableRaisingEvents = false;
-                        watcher.Created -= onCreated;
-                        // The counter is reset so the next download run starts its progress text
-                        // from 1.
-                        this.rowIndex = 0;
+                        try
+                        {
+                            sATHandler.ParallelDownload(dt, folder, cookie);
+                        }
+                        finally
+                        {
+                            watcher.EnableRaisingEvents = false;
+                            watcher.Created -= onCreated;
+                            watcher.Dispose();
+                            // The counter is reset so the next download run starts its progress text
+                            // from 1.
+                            lock (onCreatedLock)
+                                this.rowIndex = 0;
+                        }
                     }
                     else
                         throw new Exception("No se pudo comprobar la conexión al SAT");
                 }
+                else
+                    throw new Exception("No se pudo comprobar la conexión al SAT");
             }
             else
                 throw new Exception("El directorio especificado no existe");
@@ -192,10 +203,6 @@ namespace AuditaNET.Forms
                 }
                 else
                     folder = "";
-            }
-            catch (Exception ex)
-            {
-                MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
             finally
             {
@@ -1157,6 +1164,8 @@ namespace AuditaNET.Forms
         {
             // onCreated runs on a FileSystemWatcher thread, not the UI thread. rowIndex is only
             // touched here and in downloadParallel.
+            lock (onCreatedLock)
+            {
             rowIndex++;
             if (!SplashScreenManager2.IsSplashFormVisible)
             {
@@ -1167,6 +1176,7 @@ namespace AuditaNET.Forms
             // becomes "ABC". A name with no dot makes IndexOf return -1, and Substring then
             // throws.
             CLS_SATBot.ReportRowAsDownloaded(e.Name.Substring(0, e.Name.IndexOf('.')), ComprobantesSAT);
+            }
         }
 
 
