@@ -98,13 +98,15 @@ namespace AuditaNET.Forms
     }
     private void VerXMLbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
     {
+      bool bOwnsGuard = false;
       try
       {
-        // bEnableEvents acts as a reentrancy guard; the finally block always sets it back to true,
-        // even when the guard was already false on entry.
+        // bEnableEvents acts as a reentrancy guard; the finally block sets it back to true only
+        // when this handler cleared it.
         if (bEnableEvents == true)
         {
           bEnableEvents = false;
+          bOwnsGuard = true;
           this.Cursor = Cursors.WaitCursor;
 
           // Only the focused row is used, even though the grid allows checkbox multi-select.
@@ -161,7 +163,7 @@ namespace AuditaNET.Forms
       }
       finally
       {
-        bEnableEvents = true;
+        if (bOwnsGuard) { bEnableEvents = true; }
         this.Cursor = Cursors.Default;
       }
     }
@@ -193,11 +195,13 @@ namespace AuditaNET.Forms
 
     private void ExcelBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
     {
+      bool bOwnsGuard = false;
       try
       {
         if (bEnableEvents == true)
         {
           bEnableEvents = false;
+          bOwnsGuard = true;
           this.Cursor = Cursors.WaitCursor;
           using (SaveFileDialog SaveFileDialog1 = new SaveFileDialog())
           {
@@ -221,7 +225,7 @@ namespace AuditaNET.Forms
       }
       finally
       {
-        bEnableEvents = true;
+        if (bOwnsGuard) { bEnableEvents = true; }
         this.Cursor = Cursors.Default;
       }
     }
@@ -243,8 +247,8 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        // On failure only ERROR is raised, which re-enables events and hides the splash; the
-        // message in MssgError is not shown by the handler here.
+        // On failure only ERROR is raised, which re-enables events, hides the splash and shows
+        // the message in MssgError.
         CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = String.Format("LoadData: {0}", ex.Message) });
       }
     }
@@ -304,8 +308,9 @@ namespace AuditaNET.Forms
       else
       {
         MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+        return;
       }
-      // This message appears on every path, including after the save-failure message.
+      // This message appears only when the file was saved.
       MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Information);
     }
     /// <summary>
@@ -337,6 +342,7 @@ namespace AuditaNET.Forms
           case "ERROR":
             bEnableEvents = true;
             LoadingSplash.Hide();
+            MessageBox.Show(e.Response.MssgError, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
             break;
           case "FINISHED":
             bEnableEvents = true;
