@@ -162,7 +162,7 @@ namespace AuditaNET.Forms
                     {
                         col.VisibleIndex = 0;
                     }
-                    else
+                    else if (col.VisibleIndex >= 0)
                     {
                         col.VisibleIndex = col.VisibleIndex + 1;
                     }
@@ -408,6 +408,8 @@ namespace AuditaNET.Forms
                             CrystalDecisions.CrystalReports.Engine.ReportDocument rpt = CLS_Report.LoadRPT(ReportBal.GetRPTFilePath(System.IO.Path.Combine(System.Environment.CurrentDirectory, "RPT"),
                             reportInfo.Id), null);
 
+                            try
+                            {
                             for (int i = 0; i < this.TempGridCheckMarksSelection.SelectedCount; i++)
                             {
                                 currentIndex = currentIndex + 1;
@@ -452,22 +454,31 @@ namespace AuditaNET.Forms
                                     CrystalDecisions.CrystalReports.Engine.ReportDocument tempRpt = null;
 
                                     // tempRpt is assigned only when Origen equals "Recibos de
-                                    // Nómina". In every other case it stays null when the next
-                                    // line runs.
+                                    // Nómina". In every other case it stays null and the receipt
+                                    // is listed in the error message.
                                     if (string.Equals(gMaestraInfo.Origen.Trim(), "Recibos de Nómina".Trim()))
                                     {
                                         tempRpt = rpt;
                                     }
 
-                                    tempRpt.SetParameterValue("@gMaestraIds", gMaestraInfo.ID.ToString());
-                                    tempRpt.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, Archivo);
+                                    if (tempRpt != null)
+                                    {
+                                        tempRpt.SetParameterValue("@gMaestraIds", gMaestraInfo.ID.ToString());
+                                        tempRpt.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, Archivo);
+                                    }
+                                    else
+                                    {
+                                        mssgErrors += string.Format("La factura con UUID [{0}] no tiene un reporte para el origen [{1}].{2}", gMaestraInfo.uuid, gMaestraInfo.Origen, Environment.NewLine);
+                                    }
                                 }
 
                                 // The QR code for each receipt is deleted right after that
                                 // receipt's file is written.
                                 qrCodeBal.DeleteQRCode(CurrentSettings.BookId, gMaestraInfo.ID);
                             }
-
+                            }
+                            finally
+                            {
                             rpt.Close();
                             rpt.Dispose();
                             rpt = null;
@@ -475,6 +486,7 @@ namespace AuditaNET.Forms
                             if (splashScreenManager1.IsSplashFormVisible)
                             {
                                 splashScreenManager1.CloseWaitForm();
+                            }
                             }
 
                             if (!string.IsNullOrEmpty(mssgErrors))
@@ -560,7 +572,7 @@ namespace AuditaNET.Forms
 
         /// <summary>
         /// This writes one .xml file per checked receipt. A failure on one receipt is caught inside
-        /// the loop and does not stop the rest. Only the message for the last failure is kept and
+        /// the loop and does not stop the rest. The messages of all failures are kept and
         /// shown when the loop ends.
         /// </summary>
         private void ExportarXMLBarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
@@ -591,9 +603,7 @@ namespace AuditaNET.Forms
                                 try
                                 {
                                     DataRowView view = (DataRowView)this.TempGridCheckMarksSelection.GetSelectedRow(i);
-                                    // i counts from zero here, so the caption shows "0 de N" for
-                                    // the first file.
-                                    splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i, this.TempGridCheckMarksSelection.SelectedCount));
+                                    splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i + 1, this.TempGridCheckMarksSelection.SelectedCount));
                                     splashScreenManager1.SetWaitFormDescription(string.Format("Exportando [{0}] ...", view.Row["UUID"].ToString()));
 
                                     string filename;
@@ -636,8 +646,8 @@ namespace AuditaNET.Forms
                                 }
                                 catch (Exception ex)
                                 {
-                                    mssgErrors = string.Format("La factura con UUID [{0}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT. {1} {2}",
-                                        gMaestraInfo.uuid, ex.Message, ex.StackTrace);
+                                    mssgErrors += string.Format("La factura con UUID [{0}] no se pudo exportar. {1} {2}{3}",
+                                        gMaestraInfo.uuid, ex.Message, ex.StackTrace, Environment.NewLine);
                                 }
                             }
 
@@ -879,8 +889,8 @@ namespace AuditaNET.Forms
             {
                 // The order of events matters. Setting the grid to null and showing the loading
                 // panel come before the query, and NOWAITGRID comes last because it sets
-                // bEnableEvents back to true. If the query throws, only SHOWMSSG and
-                // PROGRAMMESSAGE are fired, so NOWAITGRID is never sent on that path.
+                // bEnableEvents back to true. If the query throws, SHOWMSSG is fired and
+                // then NOWAITGRID, so the form is unlocked on that path too.
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRAMMESSAGE", MssgGral = "Obteniendo los comprobantes..." });
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "LOADGRID", TableValue = null });
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "WAITGRID" });
@@ -893,25 +903,25 @@ namespace AuditaNET.Forms
                     case SatelliteId.Guardata:
                         if (_TypeDate == TypeDate.FechaFacturacion)
                         {
-                            // These calls pass the IsCancelledVisible field, not the
-                            // _IsCancelledVisible value captured at click time.
-                            RecibosTable = ReciboBal.GetRecibosNominas(_anio, _mes, IsCancelledVisible);
+                            // These calls pass the _IsCancelledVisible value captured at
+                            // click time, not the IsCancelledVisible field.
+                            RecibosTable = ReciboBal.GetRecibosNominas(_anio, _mes, _IsCancelledVisible);
                         }
                         else
                         {
                             int NumeroMes = MouthNumber;
-                            RecibosTable = ReciboBal.GetRecibosNominasByFechaPago(_anio, NumeroMes, IsCancelledVisible);
+                            RecibosTable = ReciboBal.GetRecibosNominasByFechaPago(_anio, NumeroMes, _IsCancelledVisible);
                         }
                         break;
                     case SatelliteId.AuditaNet:
                         if (_TypeDate == TypeDate.FechaFacturacion)
                         {
-                            RecibosTable = ReciboBal.GetRecibosNominasSAT(_anio, _mes, IsCancelledVisible);
+                            RecibosTable = ReciboBal.GetRecibosNominasSAT(_anio, _mes, _IsCancelledVisible);
                         }
                         else
                         {
                             int NumeroMes = MouthNumber;
-                            RecibosTable = ReciboBal.GetRecibosNominasSATByFechaPago(_anio, NumeroMes, IsCancelledVisible);
+                            RecibosTable = ReciboBal.GetRecibosNominasSATByFechaPago(_anio, NumeroMes, _IsCancelledVisible);
                         }
 
                         break;
@@ -933,6 +943,7 @@ namespace AuditaNET.Forms
             catch (Exception ex)
             {
                 callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWMSSG", MssgGral = ex.Message });
+                callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "NOWAITGRID" });
             }
             finally
             {
