@@ -157,7 +157,7 @@ namespace AuditaNET.Forms {
 
                 serverItem.Server = ServerTextEdit.Text.Trim();
                 serverItem.UserName = UserTextEdit.Text.Trim();
-                serverItem.Password = PasswordTextEdit.Text.Trim();
+                serverItem.Password = PasswordTextEdit.Text;
                 serverItem.DataBaseName = DataBaseComboBoxEdit.Text.Trim();
                 serverItem.TableName = TableNameComboBoxEdit.Text.Trim();
 
@@ -376,6 +376,9 @@ namespace AuditaNET.Forms {
 
         private void TableNameComboBoxEdit_SelectedValueChanged_1(object sender, EventArgs e) {
             try {
+                if (TableNameComboBoxEdit.EditValue == null) {
+                    return;
+                }
                 GetColumnsName();
                 
             }
@@ -409,7 +412,8 @@ namespace AuditaNET.Forms {
                 GetDataBases();
             }
             catch(Exception n) {
-                throw new Exception(string.Format("DataBaseComboBoxEdit_Enter: {0}", n.Message));
+                MessageBox.Show(string.Format("DataBaseComboBoxEdit_Enter: {0}", n.Message), "Información",
+                    MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
             }
         }
 
