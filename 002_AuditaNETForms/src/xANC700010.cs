@@ -41,6 +41,7 @@ namespace AuditaNET.Forms
         private string ExternalConnectionString;
 
         private CLS_PagosERP LoadPagosERP;
+        private bool ImportFailed;
         private BOSAT.CLS_PagosERP_BAL PagosERPBAL;
         public bool SaveLog;
         public bool SaveResult { get; set; }
@@ -169,7 +170,7 @@ namespace AuditaNET.Forms
             foreach (string origen in comprobante)
             {
                 bool otracarga = true;
-                // Each pass re-counts pending rows for this origin. The loop ends only when that
+                // Each pass re-counts pending rows for this origin. The loop ends when that
                 // count comes back 0, so every pass relies on UpdatePagosExterno taking the ids
                 // just read out of the filter's result set.
                 while (otracarga)
@@ -183,11 +184,15 @@ namespace AuditaNET.Forms
                     int CFDIServerTotal = 0;
                     try
                     {
-                        // Any database error here leaves CFDIServerTotal at 0. That ends the loop
-                        // for this origin, and the import moves on to the next one.
+                        // Any database error here is reported through the callback and ends the
+                        // import.
                         CFDIServerTotal = Controller.GetTotalCFDIExternalBD(tableName, filter + " and OrigenComprobante = '" + origen + "'", ExternalConnectionString);
                     }
-                    catch (Exception) { MessageBox.Show("Error en la base de datos  "); }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = String.Format("Error en la base de datos: {0}", ex.Message) });
+                        return;
+                    }
 
                     if (CFDIServerTotal > 0)
                     {
@@ -209,6 +214,11 @@ namespace AuditaNET.Forms
                         }
                         LoadPagosERP.CreateRowSQL(td);
                         ImportData(origen);
+                        if (ImportFailed)
+                        {
+                            ImportFailed = false;
+                            return;
+                        }
                         // The external rows are marked only after ImportData has run for this
                         // batch.
                         Controller.UpdatePagosExterno(tableName, Id, ExternalConnectionString);
@@ -242,6 +252,7 @@ namespace AuditaNET.Forms
                     }
                     else
                     {
+                        this.tipo = tipo;
                         ImportarDatos();
                     }
                 }
@@ -253,8 +264,9 @@ namespace AuditaNET.Forms
             }
             catch (Exception ex)
             {
-                // The error is reported through the callback rather than rethrown, so the import
-                // loop keeps going.
+                // The error is reported through the callback rather than rethrown, and the import
+                // loop checks ImportFailed before marking the batch.
+                ImportFailed = true;
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = String.Format("ImportData: {0}", ex.Message) });
             }
         }
@@ -269,10 +281,10 @@ namespace AuditaNET.Forms
 
                 if (row.Count() > 0)
                 {
-                    // Tipo is decided from the first row of the whole layout, not from the
-                    // filtered rows. "P" means the company's RFC matches that row's RFCEmisor
-                    // (compared trimmed and case-insensitive), and "C" means it does not.
-                    if (this.CompanyInfo.Rfc.ToUpper().Trim() == LoadPagosERP.dtLayoutPagos.Rows[0]["RFCEmisor"].ToString().Trim().ToUpper())
+                    // Tipo is the origin passed to ImportData. With no origin, it is decided from
+                    // the first row of the whole layout: "P" means the company's RFC matches that
+                    // row's RFCEmisor (compared trimmed and case-insensitive), and "C" means it does not.
+                    if (tipo == "P" || (string.IsNullOrEmpty(tipo) && this.CompanyInfo.Rfc.ToUpper().Trim() == LoadPagosERP.dtLayoutPagos.Rows[0]["RFCEmisor"].ToString().Trim().ToUpper()))
                     {
                         tipo = "P";
                     }
@@ -311,8 +323,9 @@ namespace AuditaNET.Forms
                 DocumentReportPrintSaveForm.Tipo = tipo;
                 DocumentReportPrintSaveForm.ShowDialog();
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(String.Format("generateReport: {0}", ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -333,7 +346,7 @@ namespace AuditaNET.Forms
                 }
                 else
                 {
-                    // This uses the same first-row rule as ImportarDatos. It assumes dtLayoutPagos
+                    // This uses the first-row rule that ImportarDatos falls back on. It assumes dtLayoutPagos
                     // has at least one row whenever LoadPagosERP exists.
                     if (this.CompanyInfo.Rfc.ToUpper().Trim() == LoadPagosERP.dtLayoutPagos.Rows[0]["RFCEmisor"].ToString().Trim().ToUpper())
                     {
