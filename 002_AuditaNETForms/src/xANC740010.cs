@@ -156,6 +156,7 @@ namespace AuditaNET.Forms
                         if (dtRecibosNomina.Rows.Count > limite)
                         {
                             DataTable auxDt = dtRecibosNomina.Clone();
+                            filaReco = 1;
 
                             dtRecibosNomina.AsEnumerable().ToList().ForEach(dtrow =>
                             {
@@ -175,9 +176,9 @@ namespace AuditaNET.Forms
 
                                     auxDt = dtRecibosNomina.Clone();
                                     contador = 0;
-                                    // parte, contador and filaReco are declared outside the day
-                                    // loop and are never reset per day, so the part numbers and
-                                    // row positions carry over from one split day to the next.
+                                    // parte and contador are declared outside the day loop and
+                                    // are never reset per day, so the part numbers carry over
+                                    // from one split day to the next.
                                     parte++;
                                     contadorHojas++;
                                 }
