@@ -170,11 +170,14 @@ namespace AuditaNET.Forms
 
         #region "Metodos"
 
+        private bool bOptionSucceeded;
+
         /// <summary>
         /// Ejecuta la opcion (formulaario/Operacion) solicitada.
         /// </summary>
         private void ExcecuteOption(string Option)
         {
+            bOptionSucceeded = false;
             // Re-entrancy guard: bEnableEvents is cleared for the whole call, so a second menu
             // click that arrives while an option is still running (for example, one pumped by a
             // modal dialog) is ignored rather than opening a second module.
@@ -194,6 +197,7 @@ namespace AuditaNET.Forms
                     CLS_MenuOptions opt = new CLS_MenuOptions(Option);
                     opt.ParentForm = this;
                     opt.PerformOption();
+                    bOptionSucceeded = true;
 
                 }
                 catch (Exception err)
@@ -771,11 +775,10 @@ namespace AuditaNET.Forms
         {
             try
             {
-                // The success message below is shown after every return from ExcecuteOption,
-                // including when the option failed and its error was already shown, and when the
-                // click was ignored by the event guard.
+                // The success message below is shown only when the option ran to completion.
                 ExcecuteOption("ANRH");
-                MessageBox.Show("Proceso Completado Exitosamente", "Informacion.", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                if (bOptionSucceeded)
+                    MessageBox.Show("Proceso Completado Exitosamente", "Informacion.", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             }
             catch (Exception err)
             {
