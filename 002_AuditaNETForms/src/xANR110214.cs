@@ -180,7 +180,7 @@ namespace AuditaNET.Forms
 
             // Payroll rows are removed from the grid unless permission 5 or permission 2 is held.
             // When no row survives the filter, the unfiltered table set above stays bound.
-            if(!_PERMISOS[5] && !_PERMISOS[2])
+            if(ReferenceEquals(_PERMISOS, null) || (!_PERMISOS[5] && !_PERMISOS[2]))
             {
                 DataRow[] dataRows = dtComprobantes.Select("Origen<>'Recibos de Nómina'");
                 if(dataRows.Length > 0)
@@ -191,7 +191,7 @@ namespace AuditaNET.Forms
 
             // Counters are refreshed only when at least one of permissions 0, 1, 2 or 5 is held.
             // Otherwise the labels keep their previous values.
-            if (_PERMISOS[0] || _PERMISOS[1] || _PERMISOS[2] || _PERMISOS[5])
+            if (!ReferenceEquals(_PERMISOS, null) && (_PERMISOS[0] || _PERMISOS[1] || _PERMISOS[2] || _PERMISOS[5]))
             {
                 GetTotals();
             }
@@ -256,7 +256,7 @@ namespace AuditaNET.Forms
                     }
                 }
 
-                if (!_PERMISOS[5] && !_PERMISOS[2])
+                if (ReferenceEquals(_PERMISOS, null) || (!_PERMISOS[5] && !_PERMISOS[2]))
                 {
                     DataRow[] dataRows = dtComprobantes.Select("Origen<>'Recibos de Nómina'");
                     if (dataRows.Length > 0)
@@ -276,7 +276,7 @@ namespace AuditaNET.Forms
                 // old table would point at data that is no longer shown.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "CLEARSELECTION" });
 
-                if (_PERMISOS[0] || _PERMISOS[1] || _PERMISOS[2] || _PERMISOS[5])
+                if (!ReferenceEquals(_PERMISOS, null) && (_PERMISOS[0] || _PERMISOS[1] || _PERMISOS[2] || _PERMISOS[5]))
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "GETTOTALS" });
                 }
@@ -285,6 +285,7 @@ namespace AuditaNET.Forms
             {
                 // Errors are reported through the callback as a message, so the background thread
                 // never throws back into the caller.
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "NOWAITGRID" });
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWMSSG", MssgGral = ex.Message });
             }
             finally
@@ -696,7 +697,7 @@ namespace AuditaNET.Forms
                             if (!string.IsNullOrEmpty(dataRowView["EstatusSAT"].ToString()))
                             {
                                 CLS_gMaestraSAT_BAL _gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
-                                _gMaestraInfo = _gMaestraSAT_BAL.GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                _gMaestraInfo = _gMaestraSAT_BAL.GetEntityObjects(Convert.ToInt32(dataRowView["IdgMaestra"]));
 
                                 // A uuid longer than the 36 characters of a standard UUID text
                                 // gets its XML fetched separately through GetGenericXML.
@@ -708,7 +709,7 @@ namespace AuditaNET.Forms
                             else
                             {
                                 CLS_gMaestraBAL gMaestraBAL = new CLS_gMaestraBAL();
-                                _gMaestraInfo = gMaestraBAL.GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                _gMaestraInfo = gMaestraBAL.GetEntityObjects(Convert.ToInt32(dataRowView["IdgMaestra"]));
 
                                 if (!ReferenceEquals(_gMaestraInfo, null) && _gMaestraInfo.uuid.Length > 36)
                                 {
@@ -916,7 +917,8 @@ namespace AuditaNET.Forms
                 {
                     if (this.TempGridCheckMarkSelection.SelectedCount > 0)
                     {
-                        System.Windows.Forms.FolderBrowserDialog FolderBrowserDialog = new System.Windows.Forms.FolderBrowserDialog();
+                        using (System.Windows.Forms.FolderBrowserDialog FolderBrowserDialog = new System.Windows.Forms.FolderBrowserDialog())
+                        {
                         FolderBrowserDialog.ShowDialog();
 
                         if (!string.IsNullOrEmpty(FolderBrowserDialog.SelectedPath))
@@ -970,9 +972,11 @@ namespace AuditaNET.Forms
 
                                     // The file is named after the uuid, so saving the same invoice
                                     // twice into one folder replaces the earlier file.
-                                    System.IO.StreamWriter StreamWriter = new System.IO.StreamWriter(System.IO.Path.Combine(FolderBrowserDialog.SelectedPath, string.Format("{0}.xml", _gMaestraInfo.uuid)));
-                                    StreamWriter.Write(strResult);
-                                    StreamWriter.Close();
+                                    using (System.IO.StreamWriter StreamWriter = new System.IO.StreamWriter(System.IO.Path.Combine(FolderBrowserDialog.SelectedPath, string.Format("{0}.xml", _gMaestraInfo.uuid))))
+                                    {
+                                        StreamWriter.Write(strResult);
+                                        StreamWriter.Close();
+                                    }
 
                                     // One log entry is written per saved file, named by serie and
                                     // folio.
@@ -982,6 +986,7 @@ namespace AuditaNET.Forms
                         }
 
                         System.Windows.Forms.MessageBox.Show("Archivos descargados.", "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);
+                        }
                     }
                 }
                 catch (System.Exception exc)
@@ -999,14 +1004,7 @@ namespace AuditaNET.Forms
 
         private void PrintPreviewbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
-            if (this.gridView1.IsFindPanelVisible)
-            {
-                this.gridView1.HideFindPanel();
-            }
-            else
-            {
-                this.gridView1.ShowFindPanel();
-            }
+            this.gridControl1.ShowPrintPreview();
         }
 
         private void ExcelbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
