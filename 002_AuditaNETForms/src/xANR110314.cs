@@ -112,9 +112,9 @@ namespace AuditaNET.Forms
                 CLS_PERMISOS per = permission.GetUserPermissionsOverAuditaNet();
                 if (per != null)
                 {
-                    if (per[0] ||
-                        per[1] ||
-                        per[2])
+                    if (!per[0] ||
+                        !per[1] ||
+                        !per[2])
                     {
                         foreach (DataRow dr in dtComprobantes.Rows)
                         {
@@ -197,6 +197,11 @@ namespace AuditaNET.Forms
             }
             catch (Exception ex)
             {
+                CallBack.FireEvent(new LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo
+                {
+                    StepCustom = "NOWAITGRID"
+                });
+
                 CallBack.FireEvent(new LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo
                 {
                     StepCustom = "SHOWMSSG",
@@ -848,7 +853,7 @@ namespace AuditaNET.Forms
                                 CLS_gMaestraSAT_BAL gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
 
                                 gMaestraInfo = gMaestraSAT_BAL
-                                    .GetEntityObjects(Convert.ToInt32(this.gridView1.GetFocusedRowCellValue(this.IdgMaestragridColumn)));
+                                    .GetEntityObjects(Convert.ToInt32(viewRow["IdgMaestra"]));
 
                                 // A uuid longer than 36 characters, the length of a standard UUID
                                 // text, leads to the XML being fetched separately through
@@ -863,7 +868,7 @@ namespace AuditaNET.Forms
                                 CLS_gMaestraBAL gMaestraBAL = new CLS_gMaestraBAL();
 
                                 gMaestraInfo = gMaestraBAL
-                                .GetEntityObjects(Convert.ToInt32(this.gridView1.GetFocusedRowCellValue(this.IdgMaestragridColumn)));
+                                .GetEntityObjects(Convert.ToInt32(viewRow["IdgMaestra"]));
 
                                 if (gMaestraInfo.uuid.Length > 36)
                                 {
@@ -1005,9 +1010,11 @@ namespace AuditaNET.Forms
 
                                     // An existing file with the same name in the chosen folder is
                                     // overwritten.
-                                    StreamWriter SW = new StreamWriter(Path.Combine(FolderD.SelectedPath, string.Format("{0}.xml", outputFileName)));
-                                    SW.Write(sPropuse);
-                                    SW.Close();
+                                    using (StreamWriter SW = new StreamWriter(Path.Combine(FolderD.SelectedPath, string.Format("{0}.xml", outputFileName))))
+                                    {
+                                        SW.Write(sPropuse);
+                                        SW.Close();
+                                    }
 
                                     CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio),
                                         "", 0, "Descarga OK", gMaestraInfo.Origen, "");
@@ -1073,6 +1080,9 @@ namespace AuditaNET.Forms
 
         private void OrigencheckEdit_CheckedChanged(object sender, EventArgs e)
         {
+            if (!bEnableEvents)
+                return;
+
             try
             {
                 if (bEnableEvents)
@@ -1155,7 +1165,7 @@ namespace AuditaNET.Forms
                                 splashScreenManager1.SetWaitFormDescription("...");
                             }
 
-                            CrystalDecisions.CrystalReports.Engine.ReportDocument cryRpt = new CrystalDecisions.CrystalReports.Engine.ReportDocument();
+                            CrystalDecisions.CrystalReports.Engine.ReportDocument cryRpt = null;
 
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
@@ -1165,6 +1175,11 @@ namespace AuditaNET.Forms
 
                                 if (View["RFC"].ToString() == "*****")
                                 {
+                                    if (splashScreenManager1.IsSplashFormVisible)
+                                    {
+                                        splashScreenManager1.CloseWaitForm();
+                                    }
+
                                     MessageBox.Show("Documento protegido por permisivos, no podrá ser visualizado.",
                                     "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                                     return;
@@ -1175,8 +1190,10 @@ namespace AuditaNET.Forms
 
                                 splashScreenManager1.SetWaitFormDescription(string.Format("{0} de {1}", (i + 1), TempGridCheckMarkSelection.SelectedCount));
 
-                                CLS_gMaestraInfo gMaestraInfo = gMaestraSAT_BAL
-                                    .GetEntityObjects(Convert.ToInt32(View["IdgMaestra"]));
+                                bool esSAT = !string.IsNullOrEmpty(View["EstatusSAT"].ToString());
+                                CLS_gMaestraInfo gMaestraInfo = esSAT ? gMaestraSAT_BAL
+                                    .GetEntityObjects(Convert.ToInt32(View["IdgMaestra"])) :
+                                    new CLS_gMaestraBAL().GetEntityObjects(Convert.ToInt32(View["IdgMaestra"]));
 
                                 // The file is named after the uuid, so two selected rows with the
                                 // same uuid write to the same path.
@@ -1202,7 +1219,7 @@ namespace AuditaNET.Forms
                                 }
 
                                 // A stored PDF attachment is written as-is when IdPDF is positive.
-                                // Otherwise the PDF is rendered from the SAT-side Crystal report,
+                                // Otherwise the PDF is rendered from the Crystal report of the row's side,
                                 // using this one document's id as the @gMaestraIds criterion.
                                 if (gMaestraInfo.IdPDF > 0)
                                 {
@@ -1218,7 +1235,7 @@ namespace AuditaNET.Forms
                                             {
                                                 LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filePath, fileInfo.FileData);
 
-                                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio),
+                                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio),
                                                     "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
                                             }
                                         }
@@ -1233,11 +1250,11 @@ namespace AuditaNET.Forms
                                     CLS_ReportInfo ReportInfo;
                                     if (string.Equals(gMaestraInfo.Origen.Trim(), "Recibos de Nómina".Trim()))
                                     {
-                                        ReportInfo = ReportBAL.GetReport(ReportNamegRecibos);
+                                        ReportInfo = ReportBAL.GetReport(esSAT ? ReportNamegRecibos : "GetRecibos");
                                     }
                                     else
                                     {
-                                        ReportInfo = ReportBAL.GetReport(ReportNamegComprobante);
+                                        ReportInfo = ReportBAL.GetReport(esSAT ? ReportNamegComprobante : "GetComprobantes");
                                     }
 
                                     if (ReportInfo == null)
