@@ -274,12 +274,12 @@ namespace AuditaNET.Forms
                 decimal Horas;
                 decimal Minutos;
 
-                // The "###" format rounds to a whole number before converting back, so the
+                // The "0" format rounds to a whole number before converting back, so the
                 // divisors are integers. For example, 9.6 days gives 10, and 230.4 hours gives
                 // 230.
-                Divisor = Convert.ToDecimal(Dias.TotalDays.ToString("###"));
-                Horas = Convert.ToDecimal(Dias.TotalHours.ToString("####"));
-                Minutos = Convert.ToDecimal(Dias.TotalMinutes.ToString("######"));
+                Divisor = Convert.ToDecimal(Dias.TotalDays.ToString("0"));
+                Horas = Convert.ToDecimal(Dias.TotalHours.ToString("0"));
+                Minutos = Convert.ToDecimal(Dias.TotalMinutes.ToString("0"));
 
                 CategoryRow gRow = new CategoryRow("Datos de Proceso");
 
@@ -565,6 +565,9 @@ namespace AuditaNET.Forms
             decimal CxT2 = 0.00M;
             string sAproxDias = string.Empty;
 
+            if (Divisor == 0)
+                return sAproxDias;
+
             switch (Tipo)
             {
                 case "D":
@@ -644,9 +647,9 @@ namespace AuditaNET.Forms
                 decimal amountFind = oSATPROCESOINFO.AmountFind;
                 // These divisors use the same rounding as ShowImportedResults, so a rerun of the
                 // estimates matches what was stored at the time.
-                decimal Divisor = Convert.ToDecimal(Dias.TotalDays.ToString("###"));
-                decimal Horas = Convert.ToDecimal(Dias.TotalHours.ToString("####"));
-                decimal Minutos = Convert.ToDecimal(Dias.TotalMinutes.ToString("######"));
+                decimal Divisor = Convert.ToDecimal(Dias.TotalDays.ToString("0"));
+                decimal Horas = Convert.ToDecimal(Dias.TotalHours.ToString("0"));
+                decimal Minutos = Convert.ToDecimal(Dias.TotalMinutes.ToString("0"));
 
 
                 CategoryRow gRow = new CategoryRow("Datos de Proceso");
