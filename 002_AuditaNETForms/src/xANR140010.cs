@@ -164,9 +164,9 @@ namespace AuditaNET.Forms
                 // comparison ignores case.
                 if ((string.Compare(e.DataField.Caption, "Total", true) == 0) || (string.Compare(e.DataField.Caption, "Iva", true) == 0) || (string.Compare(e.DataField.Caption, "SubTotal", true) == 0))
                 {
-                    // Values are truncated to Int64 for the sign test, so amounts between -1 and 0
-                    // are not shown in red.
-                    if ((e.Value != null) && (e.Value != DBNull.Value) && (Convert.ToInt64(e.Value) < 0))
+                    // Values are converted to Decimal for the sign test, so any negative amount
+                    // is shown in red.
+                    if ((e.Value != null) && (e.Value != DBNull.Value) && (Convert.ToDecimal(e.Value) < 0))
                     {
                         e.Appearance.ForeColor = Color.Red;
                     }
