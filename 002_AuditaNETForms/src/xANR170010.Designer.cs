@@ -44,7 +44,7 @@ namespace AuditaNET.Forms
             try
             {
                 FormNameBarStaticItem.Caption = Name;
-                if (SP.IsSplashFormVisible)
+                if (SP != null && SP.IsSplashFormVisible)
                 {
                     SP.CloseWaitForm();
                     this.Cursor = Cursors.Default;
@@ -55,8 +55,9 @@ namespace AuditaNET.Forms
                 gridView1.BestFitColumns();
                 
             }
-            catch 
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
         private void ExportarbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
