@@ -172,7 +172,8 @@ namespace AuditaNET.Forms
                 // The filter values and project id are captured on the UI thread before the worker
                 // thread starts. The worker never reads the controls itself. Convert.ToInt32
                 // throws here if no project is chosen in multi-company mode.
-                this.callback.RunMethod(new Thread(() => getInvoices(startDate, endDate, origin, typeDate, this.FilterUUID, this.FilterRFC, Convert.ToInt32(this.ProjectID))));
+                int idProject = Convert.ToInt32(this.ProjectID);
+                this.callback.RunMethod(new Thread(() => getInvoices(startDate, endDate, origin, typeDate, this.FilterUUID, this.FilterRFC, idProject)));
             }
             catch (Exception ex)
             {
@@ -629,9 +630,10 @@ namespace AuditaNET.Forms
                     for (int i = 0; i < indexRow.Length; i++)
                     {
                         CLS_ReportBAL cLS_ReportBAL = new CLS_ReportBAL();   
-                        // The value is read by row handle from the grid while on the worker
-                        // thread. Rows without a UUID are skipped silently.
-                        string UUID = Convert.ToString(this.EncabezadoGridView.GetRowCellValue(indexRow[i], "UUIDSAT"));
+                        // The value is read by row handle from the grid on the UI thread. Rows
+                        // without a UUID are skipped silently.
+                        int rowHandle = indexRow[i];
+                        string UUID = Convert.ToString(this.Invoke((Func<object>)(() => this.EncabezadoGridView.GetRowCellValue(rowHandle, "UUIDSAT"))));
                         if (!string.IsNullOrWhiteSpace(UUID))
                         {
                             try
@@ -641,8 +643,8 @@ namespace AuditaNET.Forms
                                 CLS_gMaestraSATFieldNames gMaestras = new CLS_gMaestraSATFieldNames();
 
                                 // The loaded entity supplies the ID passed to the report below. If
-                                // this lookup or GetXML throws, the outer catch skips the receipt
-                                // without mailing it.
+                                // this lookup or GetXML throws, the outer catch lists the receipt
+                                // as not sent, without mailing it.
                                 this.gMaestraInfo = this.gMaestraInfo = gMaestraBAL.GetEntityObjectsByUUID(UUID, gMaestras); 
 
                                 gMaestraInfo.XML = this.gMaestraBAL.GetXML(UUID);
@@ -712,15 +714,15 @@ namespace AuditaNET.Forms
                                 }
                                 catch (Exception ex)
                                 {
-                                    // Only send failures are collected for the final report.
-                                    // Receipts skipped for missing XML are written to the console
-                                    // alone.
+                                    // Send failures are collected for the final report, as are
+                                    // receipts skipped for missing XML.
                                     listaNoSendUUIDs.Add(UUID);
                                     Console.WriteLine(ex.Message);
                                 }
                             }
                             catch
                             {
+                                listaNoSendUUIDs.Add(UUID);
                                 Console.WriteLine($"El comprobate con UUID [{UUID}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT: {UUID}");
                             }
                         }
@@ -1029,9 +1031,9 @@ namespace AuditaNET.Forms
 
                 int index = 1;
 
-                // The extension check is case-sensitive. Anything other than ".txt", ".TXT"
-                // included, is read as Excel.
-                if (new FileInfo(path).Extension == ".txt")
+                // The extension check ignores case. Anything other than ".txt" is read as
+                // Excel.
+                if (string.Equals(new FileInfo(path).Extension, ".txt", StringComparison.OrdinalIgnoreCase))
                 {
                     StreamReader file = new StreamReader(path);
                     string uuids = string.Empty;
