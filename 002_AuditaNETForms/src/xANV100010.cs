@@ -27,10 +27,12 @@ namespace AuditaNET.Forms {
                 __dir = Path.Combine(Environment.CurrentDirectory, __dir);
                 __doc.Save(__dir);
                 webBrowser1.Navigate(__dir);
-                try {
-                    // Failure to remove the temporary file is ignored so the view still opens.
-                    File.Delete(__dir);
-                } catch (Exception) { }
+                this.FormClosed += (s, args) => {
+                    try {
+                        // Failure to remove the temporary file when the form closes is ignored.
+                        File.Delete(__dir);
+                    } catch (Exception) { }
+                };
             } catch (Exception ex) {
                 // Only the message is kept; the original stack trace is lost.
                 throw new Exception(ex.Message);
