@@ -1111,9 +1111,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         if (xImpuestos.HasChildNodes)
                                         {
                                             impuestosPago.Retenciones = new List<CLS_Retencion>();
-                                            foreach (XmlNode xRetencion in xImpuestos.ChildNodes)
+                                            foreach (XmlNode xRetencion in xImpuestos.SelectNodes("*/*"))
                                             {
-                                                if (xImpuestos.Name != "pago10:Retencion" && xImpuestos.Name != "pagos10:Retencion")
+                                                if (xRetencion.Name != "pago10:Retencion" && xRetencion.Name != "pagos10:Retencion")
                                                     continue;
 
                                                 CLS_RetencionSATInfo retencion = new CLS_RetencionSATInfo();
@@ -1154,9 +1154,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         if (xImpuestos.HasChildNodes)
                                         {
                                             impuestosPago.Traslados = new List<CLS_Traslado>();
-                                            foreach (XmlNode xTraslado in xImpuestos.ChildNodes)
+                                            foreach (XmlNode xTraslado in xImpuestos.SelectNodes("*/*"))
                                             {
-                                                if (xImpuestos.Name != "pago10:Traslado" && xImpuestos.Name != "pagos10:Traslado")
+                                                if (xTraslado.Name != "pago10:Traslado" && xTraslado.Name != "pagos10:Traslado")
                                                     continue;
 
                                                 CLS_TrasladoSATInfo traslado = new CLS_TrasladoSATInfo();
