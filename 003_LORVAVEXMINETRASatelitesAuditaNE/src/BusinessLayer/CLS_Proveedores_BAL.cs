@@ -176,7 +176,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 FechaTimbradoSAT.TabIndex = 20;
                 RazonSocialEmisorSAT.TabIndex = 24;
                 SubtotalSAT.TabIndex = 28;
-                SubtotalSAT.DisplayFormat = "c3";
+                SubtotalSAT.DisplayFormat = "c2";
                 IvaSAT.DisplayFormat = "c2";
                 TotalSAT.DisplayFormat = "c2";
 
@@ -423,10 +423,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 switch (btn)
                 {
                     case "BtnVerRPT":
-                        Properties.Resources.Reports_icon.Save(_fileTemp);
+                        using (var img = Properties.Resources.Reports_icon) img.Save(_fileTemp);
                         break;
                     case "BtnVerXML":
-                        Properties.Resources.XML_Data_2.Save(_fileTemp);
+                        using (var img = Properties.Resources.XML_Data_2) img.Save(_fileTemp);
                         break;
                 }
                 return _fileTemp;
