@@ -147,7 +147,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 {
                     System.IO.Directory.CreateDirectory(TMP_DIR);
                 }
-                Resources.Reports_icon.Save(imgPath);
+                using (var img = Resources.Reports_icon)
+                {
+                    img.Save(imgPath);
+                }
 
                 return imgPath;
             }
