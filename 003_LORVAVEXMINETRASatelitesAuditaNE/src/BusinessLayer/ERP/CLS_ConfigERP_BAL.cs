@@ -252,8 +252,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
         #region Default ERP Info
 
         /// <summary>
-        /// Returns the stored settings when they already have a template list; otherwise creates
-        /// the default folders, saves new settings and creates the e-mail templates.
+        /// Returns the stored settings when they already have a template list; otherwise, when no
+        /// record is stored, creates the default folders and saves new settings, then creates the
+        /// e-mail templates.
         /// </summary>
         public CLS_ConfigERPInfo FillDefaultDatabase()
         {
@@ -263,7 +264,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
 
                 // The record is fetched here and fetched again on the next return; only a record
                 // that already has a non-null template list counts as set up, so a record without
-                // one falls through and a new default record is saved with Id 0.
+                // one falls through and gets its templates; a new default record is saved with Id 0
+                // only when none is stored.
                 ConfigERPInfo = GetEntityObjectTopOne();
 
                 if ((ConfigERPInfo != null) && (ConfigERPInfo.Plantillas != null))
@@ -273,31 +275,34 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
                     return GetEntityObjectTopOne();
                 }
 
-                // Path.Combine with an empty first part yields relative paths such as "Pagos
-                // ERP\Archivos TXT", so the folders are created under the process's current
-                // working directory.
-                ConfigERPInfo = new CLS_ConfigERPInfo
+                if (ConfigERPInfo == null)
                 {
-                    TxtPath = Path.Combine(@"", "Pagos ERP", @"Archivos TXT"),
-                    ExitososPath = Path.Combine(@"", "Pagos ERP", @"Importados Exitosamente"),
-                    ErroresPath = Path.Combine(@"", "Pagos ERP", @"Importados con Errores"),
-                };
+                    // Path.Combine with an empty first part yields relative paths such as "Pagos
+                    // ERP\Archivos TXT", so the folders are created under the process's current
+                    // working directory.
+                    ConfigERPInfo = new CLS_ConfigERPInfo
+                    {
+                        TxtPath = Path.Combine(@"", "Pagos ERP", @"Archivos TXT"),
+                        ExitososPath = Path.Combine(@"", "Pagos ERP", @"Importados Exitosamente"),
+                        ErroresPath = Path.Combine(@"", "Pagos ERP", @"Importados con Errores"),
+                    };
 
-                //Path and the file formats
-                if (!Directory.Exists(ConfigERPInfo.TxtPath)) Directory.CreateDirectory(ConfigERPInfo.TxtPath);
+                    //Path and the file formats
+                    if (!Directory.Exists(ConfigERPInfo.TxtPath)) Directory.CreateDirectory(ConfigERPInfo.TxtPath);
 
-                if (!Directory.Exists(ConfigERPInfo.ExitososPath)) Directory.CreateDirectory(ConfigERPInfo.ExitososPath);
+                    if (!Directory.Exists(ConfigERPInfo.ExitososPath)) Directory.CreateDirectory(ConfigERPInfo.ExitososPath);
 
-                if (!Directory.Exists(ConfigERPInfo.ErroresPath)) Directory.CreateDirectory(ConfigERPInfo.ErroresPath);
+                    if (!Directory.Exists(ConfigERPInfo.ErroresPath)) Directory.CreateDirectory(ConfigERPInfo.ErroresPath);
 
-                // The record must be saved before CreateERPTemplates runs, because that method
-                // reloads it with GetEntityObjectTopOne and would get null on a first run.
-                ConfigERPInfo.Id = Save(ConfigERPInfo);
+                    // The record must be saved before CreateERPTemplates runs, because that method
+                    // reloads it with GetEntityObjectTopOne and would get null on a first run.
+                    ConfigERPInfo.Id = Save(ConfigERPInfo);
+                }
                 // Ids already stored in the record are reused; templates not yet listed are added
                 // with their day ranges and the record is saved again.
                 CreateERPTemplates();
 
-                return ConfigERPInfo;
+                return GetEntityObjectTopOne();
             }
             catch (Exception Ex)
             {
