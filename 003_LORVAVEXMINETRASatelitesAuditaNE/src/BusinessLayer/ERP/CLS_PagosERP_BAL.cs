@@ -195,8 +195,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
             TemplateField.Coord_Y = 152;
             TemplateField.Width = 112;
             TemplateField.TabIndex = 28;
-            // This field's Length is set once, to 20.
-            TemplateField.Length = 20; 
+            // This field's Length is set once, to 36.
+            TemplateField.Length = 36; 
             Fields.Add(TemplateField);
 
             TemplateField = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields();
@@ -328,7 +328,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
             TemplateField.FieldName = "UUIDFactura";
             TemplateField.Description = "UUID [Factura]";
             TemplateField.Coord_X = 5;
-            TemplateField.Length = 30;
+            TemplateField.Length = 36;
             TemplateField.Coord_Y = 413;
             TemplateField.Width = 112;
             TemplateField.TabIndex = 76; Fields.Add(TemplateField);
