@@ -60,9 +60,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
                 for (int i = 0; i < urls.Count; i++)
                 {
-                    WebClient client = new WebClient();
-                    client.Headers.Add(HttpRequestHeader.Cookie, cookie);
-                    client.DownloadFile(urls[i], Path.Combine(path, names[i]));
+                    using (WebClient client = new WebClient())
+                    {
+                        client.Headers.Add(HttpRequestHeader.Cookie, cookie);
+                        client.DownloadFile(urls[i], Path.Combine(path, names[i]));
+                    }
                     // A 200 ms pause between sequential downloads spaces out the requests to the
                     // portal.
                     Thread.Sleep(200);
@@ -86,9 +88,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 {
                     Directory.CreateDirectory(path);
                 }
-                WebClient client = new WebClient();
-                client.Headers.Add(HttpRequestHeader.Cookie, cookie);
-                client.DownloadFile(url, Path.Combine(path, uuid + ".xml"));
+                using (WebClient client = new WebClient())
+                {
+                    client.Headers.Add(HttpRequestHeader.Cookie, cookie);
+                    client.DownloadFile(url, Path.Combine(path, uuid + ".xml"));
+                }
             }
             catch (WebException e)
             {
@@ -123,19 +127,21 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     // Rows without an XML url are skipped; the UUID column gives the file name.
                     if (!string.IsNullOrEmpty(dt.Rows[index]["XML"].ToString()))
                     {
-                        WebClient client = new WebClient();
-                        client.Headers.Add(HttpRequestHeader.Cookie, cookie);
-                        try
+                        using (WebClient client = new WebClient())
                         {
-                            client.DownloadFile(dt.Rows[index]["XML"].ToString(), Path.Combine(path, dt.Rows[index]["UUID"].ToString() + ".xml"));
-                        }
-                        catch (WebException e)
-                        {
-                            Console.WriteLine("WebException: " + e.Message);
-                            // Stop prevents new iterations from starting, but downloads already in
-                            // progress finish.
-                            loopState.Stop();
-                            throw new Exception("La descarga se detuvo por problemas con el Internet");
+                            client.Headers.Add(HttpRequestHeader.Cookie, cookie);
+                            try
+                            {
+                                client.DownloadFile(dt.Rows[index]["XML"].ToString(), Path.Combine(path, dt.Rows[index]["UUID"].ToString() + ".xml"));
+                            }
+                            catch (WebException e)
+                            {
+                                Console.WriteLine("WebException: " + e.Message);
+                                // Stop prevents new iterations from starting, but downloads already in
+                                // progress finish.
+                                loopState.Stop();
+                                throw new Exception("La descarga se detuvo por problemas con el Internet");
+                            }
                         }
                     }
                 });
@@ -143,6 +149,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             catch (TimeoutException) { }
             catch (WebException) { }
+            catch (AggregateException ae)
+            {
+                exMssg = string.Format("XMLSATHandler.ParallelDownload: {0}", ae.Flatten().InnerExceptions[0].Message);
+                throw new Exception(exMssg);
+            }
             catch (Exception ex)
             {
                 exMssg = string.Format("XMLSATHandler.ParallelDownload: {0}", ex.Message);
