@@ -96,20 +96,26 @@ namespace AuditaNET.Forms
                         // This count only sets the denominator shown in the progress text.
                         // ParallelDownload still receives the whole table, so the "n of m" text
                         // can pass m if rows without a link also produce files.
-                        var rows2Download = dt.Select("XML is not null or XML <> ''", "",DataViewRowState.CurrentRows);
+                        var rows2Download = dt.Select("XML is not null and XML <> ''", "",DataViewRowState.CurrentRows);
                         if(rows2Download != null)
                         {
                             ArchivosDescargables=rows2Download.Length;
                         }
 
                         XMLSATHandler handler = new XMLSATHandler();
-                        handler.ParallelDownload(dt, folder, cookie);
-
-                        // The watcher is detached only after ParallelDownload returns. Files
-                        // created in this folder later no longer touch ComprobantesSAT or the
-                        // counter.
-                        fileWatcher.EnableRaisingEvents = false;
-                        fileWatcher.Created -= onCreated;
+                        try
+                        {
+                            handler.ParallelDownload(dt, folder, cookie);
+                        }
+                        finally
+                        {
+                            // The watcher is detached when ParallelDownload returns or throws.
+                            // Files created in this folder later no longer touch ComprobantesSAT
+                            // or the counter.
+                            fileWatcher.EnableRaisingEvents = false;
+                            fileWatcher.Created -= onCreated;
+                            fileWatcher.Dispose();
+                        }
                         // The counter restarts at zero so the next run's progress does not
                         // continue from this one.
                         rowIndex = 0;
@@ -1258,19 +1264,24 @@ namespace AuditaNET.Forms
         /// Runs once per new .xml file in the download folder while the watcher is enabled.
         /// rowIndex counts these files.
         /// </summary>
+        readonly object onCreatedLock = new object();
+
         void onCreated(object sender, FileSystemEventArgs e)
         {
-            rowIndex++;
-            if (!SplashScreenManager2.IsSplashFormVisible)
+            lock (onCreatedLock)
             {
-                SplashScreenManager2.ShowWaitForm();
-            }
-            SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1} Comprobantes.", rowIndex, ArchivosDescargables));
+                rowIndex++;
+                if (!SplashScreenManager2.IsSplashFormVisible)
+                {
+                    this.BeginInvoke(new MethodInvoker(() => { if (!SplashScreenManager2.IsSplashFormVisible) SplashScreenManager2.ShowWaitForm(); }));
+                }
+                else SplashScreenManager2.SetWaitFormDescription(String.Format("{0} de {1} Comprobantes.", rowIndex, ArchivosDescargables));
 
-            // The downloaded file name up to its first dot is taken as the UUID, so "ABC.xml"
-            // marks the row with UUID "ABC". A name with no dot makes IndexOf return -1, and
-            // Substring then throws inside the watcher callback.
-            CLS_SATBot.ReportRowAsDownloaded(e.Name.Substring(0, e.Name.IndexOf('.')), ComprobantesSAT);
+                // The downloaded file name up to its first dot is taken as the UUID, so "ABC.xml"
+                // marks the row with UUID "ABC". A name with no dot makes IndexOf return -1, and
+                // Substring then throws inside the watcher callback.
+                CLS_SATBot.ReportRowAsDownloaded(e.Name.Substring(0, e.Name.IndexOf('.')), ComprobantesSAT);
+            }
         }
 
         private void SATwebBrowser_DocumentCompleted(object sender, WebBrowserDocumentCompletedEventArgs e)
