@@ -71,13 +71,16 @@ public class XmlPreviewForm : eBookGeneralRibbonForm
             VXMLDocumentResult.Save(VFilePath);
             webBrowser.Navigate(VFilePath);
 
+            // The browser reads the file after Navigate returns, so it is removed when the form
+            // closes.
+            FormClosed += (s, args) =>
             {
                 try
                 {
                     File.Delete(VFilePath);
                 }
                 catch (Exception) { }
-            }
+            };
         }
         catch (Exception VFileEx)
         {
