@@ -193,7 +193,7 @@ namespace AuditaNET.Forms
 
                 // Without flag 5 or flag 2, payroll rows are removed before display. If no rows
                 // remain, no table is sent and the grid keeps the null set at the start.
-                if (!permisos[5] && !permisos[2])
+                if (permisos == null || (!permisos[5] && !permisos[2]))
                 {
                     // Select uses DataTable expression syntax. The origin literal must match the
                     // stored text exactly, accent included.
@@ -217,13 +217,14 @@ namespace AuditaNET.Forms
 
                 // Totals are only computed for users holding one of the origin permissions.
                 // Otherwise the summary labels keep their previous values.
-                if (permisos[0] || permisos[1] || permisos[2] || permisos[5])
+                if (permisos != null && (permisos[0] || permisos[1] || permisos[2] || permisos[5]))
                 {
                     this.CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "GETTOTALS" });
                 }
             }
             catch (Exception ex)
             {
+                this.CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "NOWAITGRID" });
                 this.CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWMSSG"
                 , MssgGral = ex.Message });
             }
@@ -847,7 +848,7 @@ namespace AuditaNET.Forms
                             if (!string.IsNullOrEmpty(_row1Selected["EstatusSAT"].ToString()))
                             {
                                 CLS_gMaestraSAT_BAL _cls_gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
-                                m_gMaestraInfo = _cls_gMaestraSAT_BAL.GetEntityObjects(Convert.ToInt32(this.gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                m_gMaestraInfo = _cls_gMaestraSAT_BAL.GetEntityObjects(Convert.ToInt32(_row1Selected["IdgMaestra"]));
                                 // A uuid longer than the 36-character UUID text form makes the XML
                                 // load through GetGenericXML instead of the stored XML.
                                 if (m_gMaestraInfo.uuid.Length > 36)
@@ -858,7 +859,7 @@ namespace AuditaNET.Forms
                             else
                             {
                                 CLS_gMaestraBAL _clsgMaestraBAL = new CLS_gMaestraBAL();
-                                m_gMaestraInfo = _clsgMaestraBAL.GetEntityObjects(Convert.ToInt32(this.gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                m_gMaestraInfo = _clsgMaestraBAL.GetEntityObjects(Convert.ToInt32(_row1Selected["IdgMaestra"]));
                                 if (m_gMaestraInfo.uuid.Length > 36)
                                 {
                                     m_gMaestraInfo.XML = _clsgMaestraBAL.GetGenericXML(Convert.ToString(m_gMaestraInfo.uuid));
