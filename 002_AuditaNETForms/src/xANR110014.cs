@@ -157,7 +157,7 @@ namespace AuditaNET.Forms
                 // (payroll visible, see LoadUserPermissions) nor 2 (payroll unmasked). If nothing
                 // but payroll came back, no second LOADGRID is sent, and the grid stays cleared by
                 // the earlier LOADGRID with a null table.
-                if (!userPermissions[5] && !userPermissions[2])
+                if (userPermissions == null || (!userPermissions[5] && !userPermissions[2]))
                 {
                     DataRow[] nominaFilters = dtComprobantes.Select("Origen<>'Recibos de Nómina'");
 
@@ -178,13 +178,14 @@ namespace AuditaNET.Forms
 
                 // Totals are refreshed only when the user holds some origin permission. Otherwise
                 // the summary labels keep their previous values.
-                if (userPermissions[0] || userPermissions[1] || userPermissions[2] || userPermissions[5])
+                if (userPermissions != null && (userPermissions[0] || userPermissions[1] || userPermissions[2] || userPermissions[5]))
                 {
                     this.CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "GETTOTALS" });
                 }
             }
             catch (Exception ex)
             {
+                this.CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "NOWAITGRID" });
                 this.CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWMSSG", MssgGral = ex.Message });
             }
             finally
