@@ -208,7 +208,7 @@ namespace AuditaNET.Forms
                 // Without either payroll flag, only rows whose Origen is not "Recibos de Nómina"
                 // reach the grid. If that leaves no rows, nothing is sent, and the grid keeps the
                 // null source loaded at the start.
-                if (!permisos[5] && !permisos[2])
+                if (permisos == null || (!permisos[5] && !permisos[2]))
                 {
                     var dtRowsToRemove = dtSource.Select("Origen<>'Recibos de Nómina'");
                     if (dtRowsToRemove.Length > 0)
@@ -227,7 +227,7 @@ namespace AuditaNET.Forms
 
                 // Totals are refreshed only when at least one origin permission is held. Otherwise
                 // the summary labels keep their previous counts.
-                if (permisos[0] || permisos[1] || permisos[2] || permisos[5])
+                if (permisos != null && (permisos[0] || permisos[1] || permisos[2] || permisos[5]))
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "GETTOTALS"});
                 }
