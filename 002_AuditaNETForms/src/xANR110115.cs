@@ -597,12 +597,12 @@ namespace AuditaNET.Forms
 
 
                                 LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL bsgMaestra = (LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL)new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL();
-                                gMaestraInfo = bsgMaestra.GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                gMaestraInfo = bsgMaestra.GetEntityObjects(Convert.ToInt32(row_["IDGMAESTRA"]));
 
                             }
                             else
                             {
-                                gMaestraInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL().GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                gMaestraInfo = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gMaestraBAL().GetEntityObjects(Convert.ToInt32(row_["IDGMAESTRA"]));
 
                             }
                             if (gMaestraInfo != null)
