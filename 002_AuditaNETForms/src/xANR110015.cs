@@ -771,11 +771,11 @@ namespace AuditaNET.Forms
 
                             if (!string.IsNullOrEmpty(firstDataRowView["EstatusSAT"].ToString()))
                             {
-                                myItem = new CLS_gMaestraSAT_BAL().GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                myItem = new CLS_gMaestraSAT_BAL().GetEntityObjects(Convert.ToInt32(firstDataRowView["IdgMaestra"]));
                             }
                             else
                             {
-                                myItem = new CLS_gMaestraBAL().GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(IdgMaestragridColumn)));
+                                myItem = new CLS_gMaestraBAL().GetEntityObjects(Convert.ToInt32(firstDataRowView["IdgMaestra"]));
                             }
 
                             if (myItem != null)
