@@ -94,11 +94,11 @@ namespace AuditaNET.Forms.SATWSProcess
             {
                 TimeSpan interval = fechaFinal.Subtract(fechaInicial);
                 // A period of 24 hours or less counts as one day. Longer periods are rounded to
-                // whole days by the "###" format, e.g. 36 hours gives TotalDays 1.5 and so 2 days.
+                // whole days by the "0" format, e.g. 36 hours gives TotalDays 1.5 and so 2 days.
                 // Hours and minutes below are rounded to whole units the same way.
-                decimal dDays = (interval.TotalHours > 24) ? Convert.ToDecimal(interval.TotalDays.ToString("###")) : 1;
-                decimal dHours = Convert.ToDecimal(interval.TotalHours.ToString("####"));
-                decimal dMinutes = Convert.ToDecimal(interval.TotalMinutes.ToString("######"));
+                decimal dDays = (interval.TotalHours > 24) ? Convert.ToDecimal(interval.TotalDays.ToString("0")) : 1;
+                decimal dHours = Convert.ToDecimal(interval.TotalHours.ToString("0"));
+                decimal dMinutes = Convert.ToDecimal(interval.TotalMinutes.ToString("0"));
 
                 mainRow = new DevExpress.XtraVerticalGrid.Rows.CategoryRow("Estadísticos estimados");
                 mainRow.ChildRows.Add(CreateRowToVGrid("Aprox. ", CalculaCxT(Result, dDays, "D")));
@@ -282,6 +282,9 @@ namespace AuditaNET.Forms.SATWSProcess
             decimal cxt = 0.0M;
             decimal count = 0.00M;
             string result = string.Empty;
+
+            if (Divisor == 0)
+                return result;
 
             switch (Tipo)
             {
