@@ -190,9 +190,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 totalSAT.TabIndex = 36;
                 monedaSAT.TabIndex = 40;
 
-                // The subtotal uses three decimals while IVA and total use two, for example 1234.5
-                // shows as $1,234.500 against $1,234.50 in the default culture.
-                subtotalSAT.DisplayFormat = "c3";
+                subtotalSAT.DisplayFormat = "c2";
                 ivaSAT.DisplayFormat = "c2";
                 totalSAT.DisplayFormat = "c2"; 
                 return templateGMaestraSATESView.Save();
@@ -417,10 +415,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 switch (btn)
                 {
                     case "BtnVerRPT":
-                        Resources.Reports_icon.Save(filePath);
+                        using (var img = Resources.Reports_icon) img.Save(filePath);
                         break;
                     case "BtnVerXML":
-                        Resources.XML_Data_2.Save(filePath);
+                        using (var img = Resources.XML_Data_2) img.Save(filePath);
                         break;
                 }
 
