@@ -238,11 +238,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 switch (btn)
                 {
                     case "BtnVerRPT":
-                        Properties.Resources.Reports_icon.Save(strFilePath);
+                        using (var img = Properties.Resources.Reports_icon) img.Save(strFilePath);
                         break;
 
                     case "BtnVerXML":
-                        Properties.Resources.XML_Data_2.Save(strFilePath);
+                        using (var img = Properties.Resources.XML_Data_2) img.Save(strFilePath);
                         break;
                 }
 
