@@ -137,5 +137,23 @@ namespace AuditaNET.Tests
                 Assert.Empty(suppliers[0].Value);
             });
         }
+
+        [Fact]
+        public void DownloadSummary_OfAOneDaySearch_Shows()
+        {
+            AuditaNETTests.Within(120, () =>
+            {
+                // ANBZ: the stored summary of a portal session that searched a single day (the session tables made as the
+                // installer makes them, which the summary empties as it closes)
+                program.SignIn();
+                new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess_BAL().CreateTablesSATProcess();
+                int folio = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_ResultSATProcess_BAL().Save(new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess.CLS_ResultSATProcess_Info
+                {
+                    ProcessUser = "admin", InitialDate = new DateTime(2024, 1, 1), FinalDate = new DateTime(2024, 1, 1),
+                    StartOn = new DateTime(2024, 1, 2, 10, 0, 0), EndOn = new DateTime(2024, 1, 2, 10, 5, 0), AmountFind = 3
+                });
+                Assert.Equal(new[] { "AuditaNET.Forms.xANR120011" }, RunOption("ANBZ", folio.ToString()).Select(w => w.Key));
+            });
+        }
     }
 }
