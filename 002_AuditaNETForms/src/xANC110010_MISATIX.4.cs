@@ -476,8 +476,7 @@ namespace AuditaNET.Forms
         }
         /// <summary>
         /// Writes the stored XML of each checked invoice to a folder the user picks. An invoice
-        /// that fails does not stop the loop, but only the last failure's message is kept and
-        /// shown.
+        /// that fails does not stop the loop, and each failure's message is kept and shown.
         /// </summary>
         private void DownloadXMLbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
@@ -539,7 +538,7 @@ namespace AuditaNET.Forms
                                         {
                                             // The message blames a missing XML for any exception,
                                             // including a failed file write.
-                                            messageError = string.Format("La factura con UUID [{0}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT. {1} {2}", gMaestraInfo.uuid, identifier.Message, identifier.StackTrace);
+                                            messageError += string.Format("La factura con UUID [{0}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT. {1} {2}", gMaestraInfo.uuid, identifier.Message, identifier.StackTrace) + Environment.NewLine;
                                         }
 
                                     }
@@ -722,7 +721,7 @@ namespace AuditaNET.Forms
         }
         /// <summary>
         /// Writes each checked invoice's cancellation receipt as XML. A row with no receipt fails
-        /// on Trim of a null value, and is reported with the last failing UUID only.
+        /// on Trim of a null value, and every failing UUID is reported.
         /// </summary>
         private void DescargarACBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
@@ -776,7 +775,7 @@ namespace AuditaNET.Forms
                                         }
                                         catch (Exception)
                                         {
-                                            messageError = string.Format("La factura con UUID [{0}] no contiene Acuse de Cancelación", gMaestraInfo.uuid);
+                                            messageError += string.Format("La factura con UUID [{0}] no contiene Acuse de Cancelación", gMaestraInfo.uuid) + Environment.NewLine;
                                         }
 
                                     }
