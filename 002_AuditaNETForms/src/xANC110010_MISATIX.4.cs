@@ -642,7 +642,7 @@ namespace AuditaNET.Forms
                                                 LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(fileName, attachInfo.FileData);
                                                 // The log entry names the file as Serie and Folio
                                                 // with a .pdf extension.
-                                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
+                                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                             }
                                         }
                                     }
