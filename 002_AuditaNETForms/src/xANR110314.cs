@@ -1236,7 +1236,7 @@ namespace AuditaNET.Forms
                                                 LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filePath, fileInfo.FileData);
 
                                                 CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio),
-                                                    "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
+                                                    "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                             }
                                         }
                                     }
