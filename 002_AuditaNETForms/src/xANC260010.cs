@@ -1254,10 +1254,7 @@ namespace AuditaNET.Forms
                                 else
                                 {
                                     CLS_ReportBAL m_ReportBAL = new CLS_ReportBAL();
-                                    // The origin is compared here without trimming, unlike the
-                                    // print-format action, so padded payroll origins get the
-                                    // invoice report.
-                                    CLS_ReportInfo m_ReportInfo = string.Compare(gMaestraInfo.Origen, "Recibos de Nómina") == 0 ? m_ReportBAL.GetReport(ReportNameRecibo) : m_ReportBAL.GetReport(ReportNameComprobante);
+                                    CLS_ReportInfo m_ReportInfo = string.Compare(gMaestraInfo.Origen.Trim(), "Recibos de Nómina") == 0 ? m_ReportBAL.GetReport(ReportNameRecibo) : m_ReportBAL.GetReport(ReportNameComprobante);
 
                                     if (m_ReportInfo == null)
                                     {
