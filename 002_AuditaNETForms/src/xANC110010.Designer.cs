@@ -186,6 +186,7 @@ namespace AuditaNET.Forms
         {
             try
             {
+                OrigenlabelControl.Text = string.Empty;
                 CLS_PermissionBAL oPermissionBAL = new CLS_PermissionBAL();
                 CLS_PERMISOS _Permisos = oPermissionBAL.GetUserPermissionsOverAuditaNet();
                 if (_Permisos != null)
@@ -507,6 +508,7 @@ namespace AuditaNET.Forms
                     List<CLS_gMaestraInfo> gMaestraInfoList = new List<CLS_gMaestraInfo>();
                     string Origen = string.Empty;
                     string tipocomprobante = string.Empty;
+                    TrabajadoresZalbenobarButtonItem.Enabled = false;
                     foreach (int Agrupacion in this.ctrL_GeneralAgrupacion1.AgrupacionIdList)
                     {
                         var tempMaestraInfoList = m_gMaestraList.FindAll(delegate(CLS_gMaestraInfo x) { return (x.AgrupacionId == Agrupacion); });
@@ -517,10 +519,6 @@ namespace AuditaNET.Forms
                                 if (info.Origen.Trim() == BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value && string.Equals(info.TipoComprobante,"egreso"))
                                 {
                                     TrabajadoresZalbenobarButtonItem.Enabled = true;
-                                }
-                                else
-                                {
-                                    TrabajadoresZalbenobarButtonItem.Enabled = false;
                                 }
 
                                 string[] monedaspesos = { "MXN", "PESOS" };
@@ -598,7 +596,7 @@ namespace AuditaNET.Forms
                             MonedaGridColumn.Visible = true;
                             VersionGridColumn.Visible = true;
                             FormaDePagoGridColumn.Visible = true;
-                            if (!string.Equals(Origen, BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value.Trim()))
+                            if (!string.Equals(Origen.Trim(), BO_LibraryGuardata.gEnumOrigenes.Recibos_de_Nómina.Value.Trim()))
                             {
                                 FechaPagoGridColumn.Visible = false;
                             }
