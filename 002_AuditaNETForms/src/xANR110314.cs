@@ -783,24 +783,31 @@ namespace AuditaNET.Forms
                         Criteria.Add(gMaestraIds);
 
                         CLS_QRCodeBAL qrBAL = new CLS_QRCodeBAL();
-                        CLS_gComprobanteInfo compInfo = new CLS_gComprobanteInfo();
-                        compInfo = ((CLS_gComprobanteBAL)(new CLS_gComproanteSAT_BAL())).GetEntityObject(gMaestraInfo.ID);
-                        if (compInfo != null)
+                        for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                         {
-                            // The QR image is stored under key 99 for the first document only, so
-                            // the report can print it. It is removed again after the report is
-                            // performed.
-                            qrBAL.BuildAndInsertQRCode(
-                            99,
-                            gMaestraInfo.ID,
-                            gMaestraInfo.Total,
-                            gMaestraInfo.TipoDeCambio,
-                            gMaestraInfo.VersionCFDI,
-                            compInfo.SelloCFD,
-                            gMaestraInfo.RFCEmisor,
-                            gMaestraInfo.RFCReceptor,
-                            gMaestraInfo.uuid,
-                            2);
+                            DataRowView qrRow = (DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i);
+                            gMaestraInfo = string.IsNullOrEmpty(qrRow["EstatusSAT"].ToString()) ?
+                                new CLS_gMaestraBAL().GetEntityObjects(Convert.ToInt32(qrRow["IdgMaestra"])) :
+                                new CLS_gMaestraSAT_BAL().GetEntityObjects(Convert.ToInt32(qrRow["IdgMaestra"]));
+                            CLS_gComprobanteInfo compInfo = new CLS_gComprobanteInfo();
+                            compInfo = ((CLS_gComprobanteBAL)(new CLS_gComproanteSAT_BAL())).GetEntityObject(gMaestraInfo.ID);
+                            if (compInfo != null)
+                            {
+                                // The QR image is stored under key 99 for every document, so the
+                                // report can print it. It is removed again after the report is
+                                // performed.
+                                qrBAL.BuildAndInsertQRCode(
+                                99,
+                                gMaestraInfo.ID,
+                                gMaestraInfo.Total,
+                                gMaestraInfo.TipoDeCambio,
+                                gMaestraInfo.VersionCFDI,
+                                compInfo.SelloCFD,
+                                gMaestraInfo.RFCEmisor,
+                                gMaestraInfo.RFCReceptor,
+                                gMaestraInfo.uuid,
+                                2);
+                            }
                         }
                        
                         //Imprimimos el documento en cuestión
@@ -809,7 +816,10 @@ namespace AuditaNET.Forms
                         Report.PerformReport(ReportInfo.Id, Criteria, 0);                        
                         
 
-                        qrBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                        for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
+                        {
+                            qrBAL.DeleteQRCode(99, Convert.ToInt32(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i))["IdgMaestra"]));
+                        }
                     }
 
 
