@@ -1216,7 +1216,7 @@ namespace AuditaNET.Forms
                                         {
                                             LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(pdfPath, _fileattachinfo.FileData);
                                             //Registro en la bitacora
-                                            CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", m_gMaestraInfo.Serie, m_gMaestraInfo.Folio), "", 0, "Descarga OK", m_gMaestraInfo.TipoComprobante, "");
+                                            CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", m_gMaestraInfo.Serie, m_gMaestraInfo.Folio), "", 0, "Descarga OK", m_gMaestraInfo.Origen, "");
                                         }
                                     }
                                 }
