@@ -38,7 +38,7 @@ namespace AuditaNET.Forms {
             bEnableEvents = true;
             return;
           }
-          if (string.IsNullOrEmpty(MonthComboBoxEdit.SelectedItem.ToString())) {
+          if (MonthComboBoxEdit.SelectedItem == null || string.IsNullOrEmpty(MonthComboBoxEdit.SelectedItem.ToString())) {
             MessageBox.Show("Debe establecer un mes.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             bEnableEvents = true;
             return;
@@ -174,6 +174,9 @@ namespace AuditaNET.Forms {
             callback2.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "MESSAGE", StrValue = "Obtener información del mes y año seleccionados..." });
 
 
+            // An origin is marked as queried only after every origin loaded, so one whose load
+            // failed is queried again on the next selection.
+            var consultados = new List<string>();
             foreach (var os in origenes.Split(',')) {
 
 
@@ -181,7 +184,7 @@ namespace AuditaNET.Forms {
                 // Origin entries may carry single quotes, so they are stripped before matching.
                 // Only origins still marked as not consulted are fetched.
                 if (OrigenesConsultados.Exists(x => x.Nombre == os.Replace("'", string.Empty) && x.Consultado == false)) {
-                  UpdateOrigen(os.Replace("'", string.Empty));
+                  consultados.Add(os.Replace("'", string.Empty));
 
                     List<CLS_gMaestraInfo> gMaestraList;
                     // The configuration is read again for each origin. It decides which monthly
@@ -240,6 +243,7 @@ namespace AuditaNET.Forms {
                   #endregion
                 }
             }
+            consultados.ForEach(UpdateOrigen);
           }
 
           // These keys must match the ones read in Callback_GralCallBack2.
@@ -397,6 +401,7 @@ namespace AuditaNET.Forms {
                   string TipoComprobante = string.Empty;
 
                   TempGridCheckMarkSelection.ClearSelection();
+                  TrabajadoresZalbenobarButtonItem.Enabled = false;
                   var gMaestraInfoList = new List<CLS_gMaestraInfo>();
                   // The grouping list is reversed in place before the rows are collected by
                   // grouping.
@@ -405,13 +410,9 @@ namespace AuditaNET.Forms {
                     List<CLS_gMaestraInfo> _temp = m_gMaestraList.FindAll(x => x.AgrupacionId == Agrupacion);
                     if (_temp != null && _temp.Count > 0) {
                       foreach (CLS_gMaestraInfo gMaestraInfo in _temp) {
-                        // Every receipt sets the button again, so its final state follows the last
-                        // receipt processed.
+                        // The button is enabled when any receipt is an "egreso" payroll receipt.
                         if (gMaestraInfo.Origen.Trim() == "Recibos de Nómina" && string.Equals(gMaestraInfo.TipoComprobante, "egreso")) {
                           TrabajadoresZalbenobarButtonItem.Enabled = true;
-                        }
-                        else {
-                          TrabajadoresZalbenobarButtonItem.Enabled = false;
                         }
 
                         // The same objects stay in the form lists across loads. The flag makes
