@@ -275,7 +275,10 @@ namespace AuditaNET.Forms
 				}
 				finally
 				{
-					TempGridCheckMarkSelection.ClearSelection();
+					if (TempGridCheckMarkSelection != null)
+					{
+						TempGridCheckMarkSelection.ClearSelection();
+					}
                     bEnableEvents = true;
 					this.Cursor = Cursors.Default;
 					if (splashScreenManager1.IsSplashFormVisible)
