@@ -32,11 +32,13 @@ namespace AuditaNET.Forms
 
         /// <summary>
         /// Checks each selected invoice against SAT and brings the stored cancelled flag in line
-        /// with SAT's answer. Runs even when bEnableEvents is false, and the finally block sets it
-        /// back to true.
+        /// with SAT's answer. It does nothing while bEnableEvents is false, clears it while it runs,
+        /// and the finally block sets it back to true.
         /// </summary>
         private void ValidarVsSATBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
+            if (!bEnableEvents) return;
+            bEnableEvents = false;
             try
             {
                 var canceladosEnSat = 0;
@@ -706,7 +708,8 @@ namespace AuditaNET.Forms
                         {
                             // With no attachment, the user may pick a PDF that is stored and then
                             // linked to the invoice.
-                            var ofdLogo = new OpenFileDialog();
+                            using (var ofdLogo = new OpenFileDialog())
+                            {
                             ofdLogo.Filter = "Pdf files (*.pdf)|*.pdf";
                             ofdLogo.RestoreDirectory = true;
 
@@ -729,6 +732,7 @@ namespace AuditaNET.Forms
                                 // opens the PDF.
                                 CLS_gMaestraInfo.IdPDF = itemrecordid;
                                 CurrentSettings.m_gMaestraBAL.Save(CLS_gMaestraInfo);
+                            }
                             }
                         }
                     }
@@ -788,8 +792,8 @@ namespace AuditaNET.Forms
                                 {
                                     try
                                     {
-                                        // i is zero-based, so the caption counts from 0.
-                                        splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i,
+                                        // i is zero-based, so one is added and the caption counts from 1.
+                                        splashScreenManager1.SetWaitFormCaption(string.Format("Exportando [{0} de {1}]", i + 1,
                                             TempGridCheckMarkSelection.SelectedCount));
                                         splashScreenManager1.SetWaitFormDescription(
                                             string.Format("Exportando [{0}] ...", CLS_gMaestraInfo.uuid));
@@ -850,7 +854,7 @@ namespace AuditaNET.Forms
                 {
                     // Clears the selection and closes the wait form whether or not the export
                     // succeeded.
-                    TempGridCheckMarkSelection.ClearSelection();
+                    if (TempGridCheckMarkSelection != null) TempGridCheckMarkSelection.ClearSelection();
                     if (splashScreenManager1.IsSplashFormVisible) splashScreenManager1.CloseWaitForm();
                     bEnableEvents = true;
                     this.Cursor = Cursors.Default;
