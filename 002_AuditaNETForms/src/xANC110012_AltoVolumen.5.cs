@@ -77,6 +77,7 @@ namespace AuditaNET.Forms {
                             // be the one removed.
                             var csType = (CurrentSatellite == SatelliteType.AuditaNET) ? 99 : 98;
 
+                            try {
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++) {
                                 splashScreenManager1.SetWaitFormDescription(String.Format("{0} de {1}", (i+1), TempGridCheckMarkSelection.SelectedCount));
 
@@ -103,6 +104,7 @@ namespace AuditaNET.Forms {
                                 if (tmpCFD != null)
                                     qRCodeBAL.BuildAndInsertQRCode(csType, resultado.ID, resultado.Total, resultado.TipoDeCambio, resultado.VersionCFDI, tmpCFD.SelloCFD, resultado.RFCEmisor, resultado.RFCReceptor, resultado.uuid, 2);
          
+                                try {
 
                                 // A positive IdPDF means a stored PDF exists. It is copied
                                 // verbatim and the report is not used for that row.
@@ -138,14 +140,16 @@ namespace AuditaNET.Forms {
                                 }
 
                               
-
-                                // Runs after both branches, so a QR code inserted for a row that
-                                // already had a stored PDF is removed as well.
+                                }
+                                finally {
+                                // Runs after both branches, and when the export throws, so a QR
+                                // code inserted for the row is removed as well.
                                 qRCodeBAL.DeleteQRCode(csType, resultado.ID);
+                                }
                             }
-
-                            // Reports are closed only on the success path. An exception inside the
-                            // loop skips this cleanup.
+                            }
+                            finally {
+                            // Reports are closed whether or not the loop ends in an exception.
                             rdDocument.Close();
                             rdDocument.Dispose();
                             rdDocument = null;
@@ -153,6 +157,7 @@ namespace AuditaNET.Forms {
                             rpdfDocument.Close();
                             rpdfDocument.Dispose();
                             rpdfDocument = null;
+                            }
 
                             if (splashScreenManager1.IsSplashFormVisible) {
                                 splashScreenManager1.CloseWaitForm();
@@ -174,9 +179,8 @@ namespace AuditaNET.Forms {
                     MessageBox.Show(String.Format("{0}\n{1}", ex.Message, ex.StackTrace), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 }
                 finally {
-                    // Runs even when nothing was selected or the dialog was cancelled. This
-                    // assumes TempGridCheckMarkSelection is not null.
-                    TempGridCheckMarkSelection.ClearSelection();
+                    // Runs even when nothing was selected or the dialog was cancelled.
+                    if (TempGridCheckMarkSelection != null) TempGridCheckMarkSelection.ClearSelection();
                     bEnableEvents = true;
                     Cursor = Cursors.Default;
 
@@ -225,11 +229,13 @@ namespace AuditaNET.Forms {
                                         // <b/>" becomes "<a><b/>". Whitespace inside text nodes is
                                         // kept.
                                         tmpXML = System.Text.RegularExpressions.Regex.Replace(tmpXML, @">\s+<", @"><");
-                                        // If the writer throws, it is not closed. The error is
+                                        // If the writer throws, it is still closed. The error is
                                         // then reported as a missing receipt.
-                                        var writer = new System.IO.StreamWriter(System.IO.Path.Combine(path, String.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(resultado, CurrentSettings.OutputNameFormat))));
-                                        writer.Write(tmpXML);
-                                        writer.Close();
+                                        using (var writer = new System.IO.StreamWriter(System.IO.Path.Combine(path, String.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(resultado, CurrentSettings.OutputNameFormat)))))
+                                        {
+                                            writer.Write(tmpXML);
+                                            writer.Close();
+                                        }
                                         LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", String.Format("{0}-{1}.xml", resultado.Serie, resultado.Folio), "", 0, "Descarga OK", resultado.Origen, "");
                                     }
                                     catch (Exception) {
