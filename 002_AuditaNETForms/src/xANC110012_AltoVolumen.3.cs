@@ -190,7 +190,13 @@ namespace AuditaNET.Forms
                 switch (e.Response.StepCustom)
                 {
                     case "ERROR":
+                        SetProgramMessage(String.Empty);
+                        LoadingSplash.Hide();
+                        ctrL_GeneralAgrupacion1.pivot.Enabled = true;
+                        NextsimpleButton.Enabled = true;
+                        PrevsimpleButton.Enabled = true;
                         MessageBox.Show(String.Format("El proceso terminó con error: {0}", e.Response.MssgError), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                        bEnableEvents = true;
                         break;
                     case "MESSAGE":
                         SetProgramMessage(e.Response.StrValue);
@@ -235,6 +241,9 @@ namespace AuditaNET.Forms
                     case "ERROR":
                         SetProgramMessage(String.Empty);
                         LoadingSplash.Hide();
+                        ctrL_GeneralAgrupacion1.pivot.Enabled = true;
+                        NextsimpleButton.Enabled = true;
+                        PrevsimpleButton.Enabled = true;
                         MessageBox.Show(String.Format("El proceso terminó con error: {0}", e.Response.MssgError), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                         bEnableEvents = true;
                         break;
