@@ -148,6 +148,7 @@ namespace AuditaNET.Forms.Talvatec
                         if (dtRecibosNomina.Rows.Count > limite)
                         {
                             var auxDt = dtRecibosNomina.Clone();
+                            filaReco = 1;
                             dtRecibosNomina.AsEnumerable().ToList().ForEach(dtrow =>
                             {
                                 #region excel
@@ -170,14 +171,10 @@ namespace AuditaNET.Forms.Talvatec
                                     contador = 0;
                                     // parte and contador are declared outside the day loop and
                                     // never reset per day, so part numbers keep climbing across
-                                    // days and a day's split counts on from the previous day's
-                                    // leftover.
+                                    // days.
                                     parte++;
                                     contadorHojas++;
                                 }
-                                // filaReco is also never reset, so on a later split day it no
-                                // longer matches that day's row count and the final partial sheet
-                                // is flushed only through the limit check.
                                 filaReco++;
 
                                 #endregion
