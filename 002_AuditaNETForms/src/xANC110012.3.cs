@@ -395,6 +395,7 @@ namespace AuditaNET.Forms
               // culture.
               clsSessVars.putVar("TOTAL_FIELD", selectedRow.Total.ToString());
               this.Close();
+              return;
             }
           }
           this.bEnableEvents = true;
