@@ -276,8 +276,7 @@ namespace AuditaNET.Forms
                                         gridColumn.SummaryItem.FieldName = gridColumn.FieldName;
                                         gridColumn.SummaryItem.DisplayFormat = "{0:C}";
                                         gridColumn.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum;
-                                        // The handler is attached again for each new column, so it
-                                        // can be subscribed more than once.
+                                        ImportGrid1View.CustomUnboundColumnData -= ImportGrid1View_CustomUnboundColumnData;
                                         ImportGrid1View.CustomUnboundColumnData += ImportGrid1View_CustomUnboundColumnData;
 
                                         columnasNuevas.Add(gridColumn.FieldName);
