@@ -153,6 +153,7 @@ namespace AuditaNET.Forms
 								colImp.SummaryItem.FieldName = colImp.FieldName;
 								colImp.SummaryItem.DisplayFormat = "{0:C}";
 								colImp.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum;
+								ImportGrid1View.CustomUnboundColumnData -= ImportGrid1View_CustomUnboundColumnData;
 								ImportGrid1View.CustomUnboundColumnData += ImportGrid1View_CustomUnboundColumnData;
 								columnasNuevas.Add(colImp.FieldName);
 							}
