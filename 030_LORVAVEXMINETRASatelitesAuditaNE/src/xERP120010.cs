@@ -234,9 +234,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
             try{
                 int count = 1;
                 FileInfo file = new FileInfo(path);
-                // The extension comparison is case sensitive. A file ending in ".TXT" is sent to
-                // the spreadsheet reader instead.
-                if (file.Extension == ".txt"){
+                // The extension comparison ignores case, so a file ending in ".TXT" is read as
+                // text too.
+                if (string.Equals(file.Extension, ".txt", StringComparison.OrdinalIgnoreCase)){
                     System.IO.StreamReader sreader = new System.IO.StreamReader(path);
                     string fileLines = string.Empty;
                     while ((fileLines = sreader.ReadLine()) != null){
