@@ -654,7 +654,7 @@ namespace AuditaNET.Forms
                 {
                     bEnableEvents = true;
                     this.Cursor = Cursors.Default;
-                    TempGridCheckMarkSelection.ClearSelection();
+                    TempGridCheckMarkSelection?.ClearSelection();
                 }
             }
         }
@@ -719,7 +719,7 @@ namespace AuditaNET.Forms
                 {
                     bEnableEvents = true;
                     this.Cursor = Cursors.Default;
-                    TempGridCheckMarkSelection.ClearSelection();
+                    TempGridCheckMarkSelection?.ClearSelection();
                 }
             }
         }
