@@ -118,6 +118,8 @@ namespace AuditaNET.Forms
             Exception importError = null;
             try
             {
+                SavebarButtonItem.Enabled = false;
+                gridControl1.Enabled = false;
                 // With no checked rows nothing is saved. The wait form is not shown, but
                 // DialogResult is still set to OK below.
                 if (this.TempGridCheckMarkSelection!=null && this.TempGridCheckMarkSelection.SelectedCount > 0) {
@@ -288,6 +290,8 @@ namespace AuditaNET.Forms
             {
                 this.splashScreenManager1.CloseWaitForm();
             }
+            SavebarButtonItem.Enabled = true;
+            gridControl1.Enabled = true;
             if (importError != null)
             {
                 MessageBox.Show(String.Format("No se pudo completar la importación: {0}", importError.Message), this.Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
