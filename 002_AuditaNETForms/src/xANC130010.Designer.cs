@@ -51,14 +51,18 @@ namespace AuditaNET.Forms
         }
         private void DescargaDirectoriobuttonEdit1_ButtonClick(object sender, DevExpress.XtraEditors.Controls.ButtonPressedEventArgs e)
         {
-            this.DescargaDirectoriobuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                this.DescargaDirectoriobuttonEdit.Text = path;
         }
         private void RespaldocomboBoxEdit_SelectedIndexChanged(object sender, System.EventArgs e)
         {
         }
         private void PathOutputbuttonEdit_ButtonClick(object sender, DevExpress.XtraEditors.Controls.ButtonPressedEventArgs e)
         {
-            this.PathOutputbuttonEdit.Text = GetPath();
+            string path = GetPath();
+            if (path.Length > 0)
+                this.PathOutputbuttonEdit.Text = path;
         }
     }
 }
