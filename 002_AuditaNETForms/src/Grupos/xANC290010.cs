@@ -296,12 +296,13 @@ namespace AuditaNET.Forms.Grupos
                             //Abro el archivo
                             Process process = new Process();
                             process.StartInfo.FileName = _NewImagePath;
-                            process.Start();
+                            bool started = process.Start();
 
                             // Blocks the form until the viewer process exits, so the temporary
-                            // file can be deleted afterwards. A failed delete is ignored, for
-                            // example when the viewer still holds the file.
-                            process.WaitForExit();
+                            // file can be deleted afterwards; a viewer already running gives no
+                            // process to wait for. A failed delete is ignored, for example when
+                            // the viewer still holds the file.
+                            if (started) process.WaitForExit();
                             //Borro el archivo temporal
                             try { File.Delete(_NewImagePath); }
                             catch { }
