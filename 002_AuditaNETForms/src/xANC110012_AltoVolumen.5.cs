@@ -115,13 +115,13 @@ namespace AuditaNET.Forms {
                                     file = fileBAL.GetFileAttach(resultado.IdPDF, true);
 
                                     // If the attachment cannot be loaded, nothing is written for
-                                    // that row and no error is raised, yet the final message still
-                                    // reports success.
+                                    // that row and the final message reports it.
                                     if (file != null && file.Id > 0) {
 
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filehandle, file.FileData);
                                         LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", resultado.Serie, resultado.Folio), "", 0, "Descarga OK", resultado.TipoComprobante, "");
                                     }
+                                    else tmpErrores = String.Format("No se pudo obtener el PDF de la factura con UUID [{0}]", resultado.uuid);
                                 }
                                 else {
                                     CrystalDecisions.CrystalReports.Engine.ReportDocument mReport = null;
@@ -163,8 +163,7 @@ namespace AuditaNET.Forms {
                                 splashScreenManager1.CloseWaitForm();
                             }
 
-                            // tmpErrores is never assigned in this method, so this line never
-                            // throws here.
+                            // tmpErrores holds the last row whose stored PDF could not be loaded.
                             if (!String.IsNullOrEmpty(tmpErrores)) throw new Exception(tmpErrores);
 
                             MessageBox.Show(String.Format("Archivos descargados correctamente."), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
@@ -180,7 +179,7 @@ namespace AuditaNET.Forms {
                 }
                 finally {
                     // Runs even when nothing was selected or the dialog was cancelled.
-                    if (TempGridCheckMarkSelection != null) TempGridCheckMarkSelection.ClearSelection();
+                    TempGridCheckMarkSelection?.ClearSelection();
                     bEnableEvents = true;
                     Cursor = Cursors.Default;
 
@@ -232,10 +231,7 @@ namespace AuditaNET.Forms {
                                         // If the writer throws, it is still closed. The error is
                                         // then reported as a missing receipt.
                                         using (var writer = new System.IO.StreamWriter(System.IO.Path.Combine(path, String.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(resultado, CurrentSettings.OutputNameFormat)))))
-                                        {
                                             writer.Write(tmpXML);
-                                            writer.Close();
-                                        }
                                         LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", String.Format("{0}-{1}.xml", resultado.Serie, resultado.Folio), "", 0, "Descarga OK", resultado.Origen, "");
                                     }
                                     catch (Exception) {
