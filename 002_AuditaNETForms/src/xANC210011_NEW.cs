@@ -454,7 +454,7 @@ namespace AuditaNET.Forms
                     SATBrowser.Document.GetElementById(id_hora_fin).SetAttribute("value", newInitialDate.Hour.ToString());
                     SATBrowser.Document.GetElementById(id_minuto_fin).SetAttribute("value", newInitialDate.Minute.ToString("D2"));
                     SATBrowser.Document.GetElementById(id_segundo_fin).SetAttribute("value", newInitialDate.Second.ToString("D2"));
-                    if (this.ComplementoComboBox.Text != "" && this.ComplementoComboBox.SelectedValue != null || this.ComplementoComboBox.SelectedValue != "0")
+                    if (this.ComplementoComboBox.Text != "" && this.ComplementoComboBox.SelectedValue != null && this.ComplementoComboBox.SelectedValue != "0")
                     {
                         SATBrowser.Document.GetElementById(id_select_complementos).SetAttribute("value", this.ComplementoComboBox.SelectedValue.ToString());
                     }
@@ -686,7 +686,7 @@ namespace AuditaNET.Forms
                     SATBrowser.Document.GetElementById(id_hora_fin).SetAttribute("value", newInitialDate.Hour.ToString());
                     SATBrowser.Document.GetElementById(id_minuto_fin).SetAttribute("value", newInitialDate.Minute.ToString("D2"));
                     SATBrowser.Document.GetElementById(id_segundo_fin).SetAttribute("value", newInitialDate.Second.ToString("D2"));
-                    if (this.ComplementoComboBox.Text != "" && this.ComplementoComboBox.SelectedValue != null || this.ComplementoComboBox.SelectedValue.ToString() != "0")
+                    if (this.ComplementoComboBox.Text != "" && this.ComplementoComboBox.SelectedValue != null && this.ComplementoComboBox.SelectedValue.ToString() != "0")
                     {
                         SATBrowser.Document.GetElementById(id_select_complementos).SetAttribute("value", this.ComplementoComboBox.SelectedValue.ToString());
                     }
