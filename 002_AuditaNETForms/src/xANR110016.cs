@@ -804,10 +804,15 @@ namespace AuditaNET.Forms
 
 
                             CLS_Report _CLSReport = new CLS_Report() { connectionString = GLOBAL.CONFIG.SystemConnectionString };
-                            _CLSReport.PerformReport(_reportinfo.Id, _array, 0);
-
-                            //Borrar Código QR.
-                            _clsQR.DeleteQRCode(99, m_gMaestraInfo.ID);
+                            try
+                            {
+                                _CLSReport.PerformReport(_reportinfo.Id, _array, 0);
+                            }
+                            finally
+                            {
+                                //Borrar Código QR.
+                                _clsQR.DeleteQRCode(99, m_gMaestraInfo.ID);
+                            }
                         }
                     }
                 }
