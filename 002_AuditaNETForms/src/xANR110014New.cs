@@ -1158,11 +1158,16 @@ namespace AuditaNET.Forms
                         //Fin de código añadido 12.08.2020
 
                         var rpt = new CLS_Report();
-                        rpt.PerformReport(_identifiedReport.Id, arrIds, 0);
-
-                        //Código añadido 12.08.2020
-                        QRCodeBal.DeleteQRCode(99, gMaestraInfo.ID);
-                        //Fin de código añadido 12.08.2020
+                        try
+                        {
+                            rpt.PerformReport(_identifiedReport.Id, arrIds, 0);
+                        }
+                        finally
+                        {
+                            //Código añadido 12.08.2020
+                            QRCodeBal.DeleteQRCode(99, gMaestraInfo.ID);
+                            //Fin de código añadido 12.08.2020
+                        }
 
 
                     }
@@ -1508,8 +1513,8 @@ namespace AuditaNET.Forms
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filepath, fileAttachInfo.FileData);
 
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0,
-                                             "Descarga OK", gMaestraInfo.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0,
+                                             "Descarga OK", gMaestraInfo.Origen, "");
                                     }                                    
                                 }
                                 else
