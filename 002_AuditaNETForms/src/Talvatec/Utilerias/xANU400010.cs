@@ -1249,7 +1249,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                                         if (FileAttachments != null && FileAttachments.Id > 0)
                                         {
                                             LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(ptah, FileAttachments.FileData);
-                                            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", EntityObject.Serie, EntityObject.Folio), "", 0, "Descarga OK", EntityObject.TipoComprobante, "");
+                                            LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", EntityObject.Serie, EntityObject.Folio), "", 0, "Descarga OK", EntityObject.Origen, "");
                                         }
                                     }
                                     else
