@@ -542,7 +542,7 @@ namespace AuditaNET.Forms
                         LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo gComprobanteInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo();
                         gComprobanteInfo = ((LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_gComprobanteBAL)new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gComproanteSAT_BAL()).GetEntityObject(gMaestraInfo.ID);
                         // The QR code is built from the first row's document only, before the
-                        // report runs. It is deleted right after PerformReport returns.
+                        // report runs. It is deleted once PerformReport ends, even when it throws.
                         if (gComprobanteInfo != null)
                         {
                             bsQRCodes.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
@@ -550,8 +550,14 @@ namespace AuditaNET.Forms
 
                         LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report rEport = new LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report();
                         rEport.connectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
-                        rEport.PerformReport(Report.Id, TempReportParameter, 0);
-                        bsQRCodes.DeleteQRCode(99, gMaestraInfo.ID);
+                        try
+                        {
+                            rEport.PerformReport(Report.Id, TempReportParameter, 0);
+                        }
+                        finally
+                        {
+                            bsQRCodes.DeleteQRCode(99, gMaestraInfo.ID);
+                        }
 
                     }
 
