@@ -155,5 +155,33 @@ namespace AuditaNET.Tests
                 Assert.Equal(new[] { "AuditaNET.Forms.xANR120011" }, RunOption("ANBZ", folio.ToString()).Select(w => w.Key));
             });
         }
+
+        [Fact]
+        public void CancelledVouchers_APayrollEgresoStaysNegativeWhenItsGroupIsFocusedAgain()
+        {
+            AuditaNETTests.Within(120, () =>
+            {
+                program.SignIn();
+                // the month's cancelled payroll egreso of 100 in group 5, as the search (xANC280010) leaves it in the window
+                var window = new AuditaNET.Forms.xANC280010 { CurrentSatellite = AuditaNET.Forms.xANC280010.SatelliteType.AuditaNET };
+                Run(() => { window.Show(); Application.DoEvents(); });
+                var flags = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance;
+                var list = (IList)Activator.CreateInstance(typeof(AuditaNET.Forms.xANC280010).GetField("m_gMaestraList", flags).FieldType);
+                object voucher = Activator.CreateInstance(list.GetType().GetGenericArguments()[0]);
+                foreach (var value in new Dictionary<string, object> { { "Origen", "Recibos de Nómina" }, { "TipoComprobante", "egreso" }, { "Total", 100.0 }, { "TipoDeCambio", 1.0 }, { "AgrupacionId", 5 } })
+                    voucher.GetType().GetProperty(value.Key).SetValue(voucher, value.Value);
+                list.Add(voucher);
+                typeof(AuditaNET.Forms.xANC280010).GetField("m_gMaestraList", flags).SetValue(window, list);
+                var groups = (AuditaNET.Controls.CTRL_GeneralAgrupacion)typeof(AuditaNET.Forms.xANC280010).GetField("ctrL_GeneralAgrupacion1", flags).GetValue(window);
+                groups.AgrupacionIdList = new List<int> { 5 };
+                var focused = typeof(AuditaNET.Forms.xANC280010).GetMethod("ctrL_GeneralAgrupacion1_FocuserRowChanged", flags);
+                // the group focused, then focused again
+                Run(() => focused.Invoke(window, new object[] { groups, EventArgs.Empty }));
+                Run(() => focused.Invoke(window, new object[] { groups, EventArgs.Empty }));
+                object shown = Assert.Single(((IEnumerable)window.ImportGrid2Control1.DataSource).Cast<object>());
+                Assert.Equal(-100.0, shown.GetType().GetProperty("Total").GetValue(shown));
+                window.Close();
+            });
+        }
     }
 }
