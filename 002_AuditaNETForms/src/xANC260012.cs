@@ -145,8 +145,8 @@ namespace AuditaNET.Forms
 			// today's date. bEnableEvents is forced to true so the Load and Search guards let the
 			// calls through.
 			bEnableEvents = true; string month = MonthComboBoxEdit.SelectedItem.ToString(); int anio = Convert.ToInt32(AnioSpinEdit.EditValue);
-			// Calling the Load handler again rebuilds the business objects, permissions and
-			// callback for the current satellite.
+			// Calling the Load handler again rebuilds the business objects and permissions for
+			// the current satellite.
 			xANC110010_Load(this, new EventArgs());
 			// Restores the period the user had chosen so the search below runs on it rather than
 			// on the current month.
@@ -424,7 +424,8 @@ namespace AuditaNET.Forms
 					SetProgramMessage("Cargando información");
 					// The checkbox selector must exist before any handler reads the selection.
 					// Every selection-based action goes through it.
-					TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
+					if (TempGridCheckMarkSelection == null)
+						TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
 					FormNameBarStaticItem.Caption = this.Name;
 					loadActualDate();
 					// Runs before the satellite branches. Its check reads the Guardata general
@@ -433,15 +434,19 @@ namespace AuditaNET.Forms
 					CLS_xtraGridControl gC = new CLS_xtraGridControl();
 					gC.RestoreDevexpressLayout(this.Name, ((int)CurrentSatellite).ToString(), ImportGrid1View);
 
-					// Permissions are appended to the label text. Calling Load again, as
-					// reloadData does, appends the list a second time.
+					// Permissions are appended to the label text, so it is emptied first for a
+					// Load called again, as reloadData does.
+					OrigenlabelControl.Text = string.Empty;
 					LoadUserPermissions();
 
 					// The callback must exist before any search, because LoadCFDIs reports only
 					// through it.
-					CallBack = new CLS_BackgroundCallBack();
-					CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
-					LoadingSplash = new CTRL_LoadingSplash(this);
+					if (CallBack == null)
+					{
+						CallBack = new CLS_BackgroundCallBack();
+						CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
+						LoadingSplash = new CTRL_LoadingSplash(this);
+					}
 
 					#region GUARDATA
 					// Each satellite swaps in its own field-name and BAL subclasses. The rest of
@@ -574,13 +579,14 @@ namespace AuditaNET.Forms
 
 					// The load runs on a separate thread. This handler returns right away, and
 					// bEnableEvents is managed through the WAITGRID and NOWAITGRID events.
+					bEnableEvents = false;
 					CallBack.RunMethod(new System.Threading.Thread(
 					() =>
 					{ LoadCFDIs(anio, mes, _mesNumero, origen, showCancelled, _FieldsMaestra, _FieldsPago, _FieldsDocto, _FieldsComprobante, _ReportInfo, _ReportBAL, _m_gMaestraBAL, _PagosBAL, _ReportNameGenericPayments, _nm_gMaestraBAL, _nFieldsMaestra); }
 					));
 				}
 				catch (Exception ex)
-				{ MessageBox.Show("SearchSimpleButton_Click: " + ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information); }
+				{ bEnableEvents = true; MessageBox.Show("SearchSimpleButton_Click: " + ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information); }
 			}
 		}
 		#endregion
@@ -888,6 +894,8 @@ namespace AuditaNET.Forms
 
 								// A stored PDF attachment, when IdPDF is above 0, is written as it
 								// is. The report is rendered only when no attachment exists.
+								try
+								{
 								if (gInfo.IdPDF > 0)
 								{
 									CLS_FileAttachInfo fInfo = new CLS_FileAttachInfo();
@@ -909,9 +917,13 @@ namespace AuditaNET.Forms
 									rDoc.SetParameterValue("@gMaestraIds", gInfo.ID.ToString());
 									rDoc.ExportToDisk(ExportFormatType.PortableDocFormat, destinationPdf);
 								}
+								}
+								finally
+								{
 								// The QR row is deleted for every row, whether it came from the
 								// attachment or from the report.
 								qRCodeBAL.DeleteQRCode(satellite, gInfo.ID);
+								}
 							}
 							}
 							finally
