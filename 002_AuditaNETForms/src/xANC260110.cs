@@ -692,19 +692,23 @@ namespace AuditaNET.Forms
                     this.m_IsCancelledVisible = false;
                     ExportarZalbenobarButtonItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never;
                     SetProgramMessage("Cargando información");
-                    TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
+                    if (TempGridCheckMarkSelection == null)
+                        TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
                     FormNameBarStaticItem.Caption = this.Name;
                     this.loadActualDate();
                     ActDesButton();
                     new CLS_xtraGridControl().RestoreDevexpressLayout($"{Name}{(int)CurrentSatellite}{LORVAVEX.EVRERA.GLOBAL.gUsuario.Iniciales}", ImportGrid1View);
+                    OrigenlabelControl.Text = string.Empty;
                     LoadUserPermissions();
 
-                    // The callback and splash objects are created on every Load. Because
-                    // reloadData calls Load again, the handler is attached again to a fresh
-                    // callback object.
-                    CallBack = new CLS_BackgroundCallBack();
-                    CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
-                    LoadingSplash = new CTRL_LoadingSplash(this);
+                    // The callback and splash objects are created on the first Load only;
+                    // reloadData calls Load again.
+                    if (CallBack == null)
+                    {
+                        CallBack = new CLS_BackgroundCallBack();
+                        CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
+                        LoadingSplash = new CTRL_LoadingSplash(this);
+                    }
 
                     // Each satellite gets its own field-name sets, BALs, export name format and
                     // report names. Every later query and report uses whatever was set here.
@@ -839,6 +843,7 @@ namespace AuditaNET.Forms
 
                     // Every value the worker needs is copied into locals first, so the thread
                     // never reads form controls or fields while it runs.
+                    bEnableEvents = false;
                     CallBack.RunMethod(new Thread(() =>
                     {
                         LoadCFDIs(anio, mes, _mesNumero, origen, showCancelled, _FieldsMaestra, _FieldsPago, _FieldsDocto, _FieldsComprobante, _ReportInfo, _ReportBAL, _m_gMaestraBAL, _PagosBAL, _ReportNameGenericPayments);
@@ -846,6 +851,7 @@ namespace AuditaNET.Forms
                 }
                 catch (Exception exc)
                 {
+                    bEnableEvents = true;
                     MessageBox.Show(exc.Message + Environment.NewLine + exc.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                 }
             }
