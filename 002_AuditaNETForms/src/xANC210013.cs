@@ -958,7 +958,7 @@ namespace AuditaNET.Forms
                             resultados.Rows.Clear();
                             presentarNoDescargados = true;
                             SATBrowser.Navigate(SATBrowser.Url);
-                            break;
+                            return resultados;
                         }
                     }
 
