@@ -259,7 +259,7 @@ namespace AuditaNET.Forms
     /// </summary>
     private void ExportToExceltoPdf(string FileName, GridView DataView, GridControl GridC, Boolean AutoSize)
     {
-      string fileExtenstion = new System.IO.FileInfo(FileName).Extension;
+      string fileExtenstion = new System.IO.FileInfo(FileName).Extension.ToLowerInvariant();
 
       // These print options change the live grid view and stay in effect after the export.
       DataView.OptionsPrint.PrintFooter = false;
