@@ -1057,7 +1057,7 @@ namespace AuditaNET.Forms.Dalnolio
             CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWLOADING" });
             // The file extension picks the format. The dialog filter offers only .xlsx, and an
             // unknown extension writes nothing, which leads to the "could not save" message.
-            string Extension = new FileInfo(FileName).Extension;
+            string Extension = new FileInfo(FileName).Extension.ToLowerInvariant();
 
             DataView.OptionsPrint.PrintFooter = false;
             DataView.OptionsPrint.UsePrintStyles = false;
@@ -1105,9 +1105,11 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 MessageBox.Show("El archivo no se pudo guardar." + System.Environment.NewLine + System.Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
-            // FINISHED restores bEnableEvents and the cursor before the closing message.
+            // FINISHED restores bEnableEvents and the cursor before the closing message, which is
+            // shown only when the file was saved.
             CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
-            MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+            if (File.Exists(FileName))
+                MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
         }
     }
 }
