@@ -401,12 +401,11 @@ namespace AuditaNET.Forms.ERP
 
         /// <summary>
         /// Exports a grid to the file named, choosing the format from the extension. Only .xls,
-        /// .xlsx and .pdf write a file. The comparison is case-sensitive, so ".XLSX" writes nothing
-        /// and the "could not be saved" message follows.
+        /// .xlsx and .pdf write a file, in any letter case.
         /// </summary>
         private void ExportToExceltoPdf(string FileName, DevExpress.XtraGrid.Views.Grid.GridView DataView, DevExpress.XtraGrid.GridControl GridC, bool AutoSize)
         {
-            string ofileextension = new System.IO.FileInfo(FileName).Extension;
+            string ofileextension = new System.IO.FileInfo(FileName).Extension.ToLowerInvariant();
 
             // These print options apply to the export too. Details and groups are expanded so
             // nothing collapsed is left out of the file, and columns are best-fitted first.
@@ -454,10 +453,11 @@ namespace AuditaNET.Forms.ERP
             else
             {
                 MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
 
             }
 
-            // This message is shown even after one of the error messages above.
+            // This message is shown only when the file was saved.
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Information);
 
         }
