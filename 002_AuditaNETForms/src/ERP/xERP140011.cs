@@ -459,9 +459,7 @@ namespace AuditaNET.Forms.ERP
         /// </summary>
         private void ExportToExceltoPdf(string FileName, GridView DataView, GridControl GridC, bool AutoSize)
         {
-            // The extension is compared case-sensitively with the switch cases below. For example,
-            // "REPORTE.XLSX" matches no case, so nothing is exported.
-            string fileExtenstion = new FileInfo(FileName).Extension;
+            string fileExtenstion = new FileInfo(FileName).Extension.ToLowerInvariant();
 
             // These print options change the grid view itself and stay in effect after the export.
             // Detail views and groups are expanded so that the file contains every nested row.
@@ -518,9 +516,10 @@ namespace AuditaNET.Forms.ERP
             else
             {
                 MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
             }
 
-            // This message appears in every case, even right after one of the error dialogs above.
+            // This message appears only when the file was saved.
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
         }
     }
