@@ -855,7 +855,7 @@ namespace AuditaNET.Forms.Paper
         /// </summary>
         private void ExportToExceltoPdf(string FileName)
         {
-            string FileExtenshion = new FileInfo(FileName).Extension;
+            string FileExtenshion = new FileInfo(FileName).Extension.ToLowerInvariant();
 
 
             gridView1.OptionsPrint.PrintFooter = false;
@@ -908,8 +908,9 @@ namespace AuditaNET.Forms.Paper
             else
             {
                 System.Windows.Forms.MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Stop);
+                return;
             }
-            // This shows even after a failed save or open.
+            // This shows once the file is saved, even after a failed open.
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK);
         }
 
