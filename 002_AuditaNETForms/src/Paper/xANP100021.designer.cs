@@ -364,7 +364,7 @@ namespace AuditaNET.Forms.Paper
         private void ExportToExceltoPdf(string FileName, GridView DataView, DevExpress.XtraGrid.GridControl GridC, bool AutoSize)
         {
 
-            string FileExtension = new FileInfo(FileName).Extension;
+            string FileExtension = new FileInfo(FileName).Extension.ToLowerInvariant();
 
             // Default export parameters used
             DataView.OptionsPrint.PrintFooter = false;
@@ -401,6 +401,7 @@ namespace AuditaNET.Forms.Paper
             else
             {
                 MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Hand);                //Specific file not found on the system
+                return;
             }
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK);
         }
