@@ -575,7 +575,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
         private void ExportToExceltoPdf(string FileName, DevExpress.XtraGrid.Views.Grid.GridView DataView, GridControl GridC, bool AutoSize)
         {
-            string exportFileExtension = new System.IO.FileInfo(FileName).Extension;
+            string exportFileExtension = new System.IO.FileInfo(FileName).Extension.ToLowerInvariant();
             DataView.OptionsPrint.PrintFooter = false;
             DataView.OptionsPrint.UsePrintStyles = false;
             DataView.OptionsPrint.PrintDetails = false;
@@ -620,6 +620,7 @@ namespace AuditaNET.Forms.SATWSProcess
             {
                 string msg = "El archivo no se pudo guardar." + System.Environment.NewLine + System.Environment.NewLine + "Path: " + FileName;
                 MessageBox.Show(msg, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
             }
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
