@@ -702,10 +702,9 @@ namespace AuditaNET.Forms.SATWSProcess
         /// <param name="AutoSize">True = Ajusta el tamaño del documento a las columnas.</param>
         private void ExportToExceltoPdf(String FileName, GridView DataView, DevExpress.XtraGrid.GridControl GridC, bool AutoSize)
         {
-            // The extension is compared as written, so only the lowercase forms .xls, .xlsx and
-            // .pdf produce a file. Anything else writes nothing and ends in the "could not be
-            // saved" message.
-            String strExtension = new System.IO.FileInfo(FileName).Extension;
+            // The extension is compared in lowercase, so only .xls, .xlsx and .pdf produce a file.
+            // Anything else writes nothing and ends in the "could not be saved" message.
+            String strExtension = new System.IO.FileInfo(FileName).Extension.ToLowerInvariant();
             DataView.OptionsPrint.PrintFooter = false;
             DataView.OptionsPrint.UsePrintStyles = false;
             DataView.OptionsPrint.PrintDetails = false;
@@ -747,9 +746,10 @@ namespace AuditaNET.Forms.SATWSProcess
             {
                 String msgbody = "El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName;
                 MessageBox.Show(msgbody, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
             }
 
-            // Shown after every call, even after one of the error messages above.
+            // Shown only when the file was saved.
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
         #endregion
