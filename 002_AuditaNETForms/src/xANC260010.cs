@@ -755,7 +755,8 @@ namespace AuditaNET.Forms
                     SetProgramMessage("Cargando información");
                     // The selector wraps ImportGrid1View. All ribbon actions read the checked rows
                     // from it and not from the grid's own selection.
-                    TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
+                    if (TempGridCheckMarkSelection == null)
+                        TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);
                     FormNameBarStaticItem.Caption = this.Name;
                     
                     loadActualDate();
@@ -764,13 +765,16 @@ namespace AuditaNET.Forms
 
                     CLS_xtraGridControl m_xtraGridControl = new CLS_xtraGridControl();
                     m_xtraGridControl.RestoreDevexpressLayout(string.Format("{0}{1}{2}", this.Name, (int)CurrentSatellite, GLOBAL.gUsuario.Iniciales), ImportGrid1View);
+                    OrigenlabelControl.Text = string.Empty;
                     LoadUserPermissions();
 
-                    // reloadData calls this handler again, which creates a new CallBack and
-                    // subscribes once more. Any searches already started keep reporting through
-                    // the earlier instance.
-                    CallBack = new CLS_BackgroundCallBack();
-                    CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
+                    // The callback is created on the first Load only; reloadData calls this
+                    // handler again.
+                    if (CallBack == null)
+                    {
+                        CallBack = new CLS_BackgroundCallBack();
+                        CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(EventCallBackGral);
+                    }
 
                     // Create our entities
                     if (CurrentSatellite == SatelliteType.Guardata)
@@ -910,6 +914,7 @@ namespace AuditaNET.Forms
                     var _PagosBAL = this.PagosBAL;
                     var _ReportNameGenericPayments = this.ReportNameGenericPayments;
 
+                    bEnableEvents = false;
                     CallBack.RunMethod(new Thread(() =>
                     {
                         LoadCFDIs(anio, mes, _mesNumero, origen, showCancelled, _FieldsMaestra, _FieldsPago, _FieldsDocto, _FieldsComprobante, _ReportInfo, _ReportBAL, _m_gMaestraBAL, _PagosBAL, _ReportNameGenericPayments);
@@ -918,6 +923,7 @@ namespace AuditaNET.Forms
 
                 catch (Exception ex)
                 {
+                    bEnableEvents = true;
                     MessageBox.Show("SearchSimpleButton_Click: " + ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                 }
                 finally
@@ -927,7 +933,6 @@ namespace AuditaNET.Forms
                     // NOWAITGRID.
                     if (splashScreenManager1.IsSplashFormVisible) { splashScreenManager1.CloseWaitForm(); }
 
-                    bEnableEvents = true;
                     SetProgramMessage(string.Empty);
                     this.Cursor = Cursors.Default;
                 }
@@ -1157,9 +1162,10 @@ namespace AuditaNET.Forms
                                         // Whitespace between tags is removed, so "<a>\n  <b>"
                                         // becomes "<a><b>". Text inside elements is left as it is.
                                         xmlnew = Regex.Replace(xmlnew, @">\s+<", "><", RegexOptions.None);
-                                        StreamWriter sw = new StreamWriter(Path.Combine(strPath, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(gMaestraInfo, OutputNameFormat))));
-                                        sw.Write(xmlnew);
-                                        sw.Close();
+                                        using (StreamWriter sw = new StreamWriter(Path.Combine(strPath, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(gMaestraInfo, OutputNameFormat)))))
+                                        {
+                                            sw.Write(xmlnew);
+                                        }
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", gMaestraInfo.Serie + "-" + gMaestraInfo.Folio + ".xml", "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                     }
                                     catch (Exception ex)
@@ -1433,6 +1439,8 @@ namespace AuditaNET.Forms
                             using (xANC150010 xANC150010Dialog = new xANC150010())
                             {
                                 xANC150010Dialog.gMaestraInfoList = gMaestraInfoList;
+                                xANC150010Dialog.gMaestraBal = m_gMaestraBAL;
+                                xANC150010Dialog.CurrentSatellite = (xANC110012.SatelliteType)CurrentSatellite;
                                 xANC150010Dialog.ShowDialog();
                             }
                             reloadData();
