@@ -866,9 +866,10 @@ namespace AuditaNET.Forms
                                         // unchanged.
                                         strXml = Regex.Replace(strXml, @">\s+<", @"><", RegexOptions.None);
 
-                                        var writer = new StreamWriter(Path.Combine(strBoxedBillQty, string.Format(@"{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(aux, this.OutputNameFormat))));
-                                        writer.Write(strXml);
-                                        writer.Close();
+                                        using (var writer = new StreamWriter(Path.Combine(strBoxedBillQty, string.Format(@"{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(aux, this.OutputNameFormat)))))
+                                        {
+                                            writer.Write(strXml);
+                                        }
 
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format(@"{0}-{1}.xml", aux.Serie, aux.Folio), "", 0, "Descarga OK", aux.Origen, "");
                                     }
@@ -1006,7 +1007,7 @@ namespace AuditaNET.Forms
                                         {
                                             //crea el pdf y lo descarga
                                             LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(myPDFFilePath, myFileInfo.FileData);
-                                            CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format(@"{0}{1}.xml", myMaestraInfo.Serie, myMaestraInfo.Folio), "", 0, "Descarga OK", myMaestraInfo.TipoComprobante, "");
+                                            CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format(@"{0}{1}.pdf", myMaestraInfo.Serie, myMaestraInfo.Folio), "", 0, "Descarga OK", myMaestraInfo.Origen, "");
                                         }
                                     }
                                 }
@@ -1209,6 +1210,8 @@ namespace AuditaNET.Forms
                                 using (xANC150010 myCFDIMoveForm = new xANC150010())
                                 {
                                     myCFDIMoveForm.gMaestraInfoList = myList;
+                                    myCFDIMoveForm.gMaestraBal = m_gMaestraBAL;
+                                    myCFDIMoveForm.CurrentSatellite = (xANC110012.SatelliteType)CurrentSatellite;
                                     myCFDIMoveForm.ShowDialog();
                                 }
                                 this.reloadData();
