@@ -797,9 +797,10 @@ namespace AuditaNET.Forms
 										// Whitespace between tags is removed, so ">\n  <" becomes
 										// "><". Text inside elements is left as it is.
 										temporalString = Regex.Replace(temporalString, @">\s+<", "><"); gInfo.XML = temporalString;
-										StreamWriter ow = new StreamWriter(Path.Combine(argFilePath, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(gInfo, OutputNameFormat))));
-										ow.Write(gInfo.XML);
-										ow.Close();
+										using (StreamWriter ow = new StreamWriter(Path.Combine(argFilePath, string.Format("{0}.xml", m_gMaestraBAL.GetMaestraOutputFileName(gInfo, OutputNameFormat)))))
+										{
+											ow.Write(gInfo.XML);
+										}
 										CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", gInfo.Serie, gInfo.Folio), "", 0, "Descarga OK", gInfo.Origen, "");
 									}
 									catch (Exception ex)
@@ -904,7 +905,7 @@ namespace AuditaNET.Forms
 									if (fInfo != null && fInfo.Id > 0)
 									{
 										LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(destinationPdf, fInfo.FileData);
-										CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gInfo.Serie, gInfo.Folio), "", 0, "Descarga OK", gInfo.TipoComprobante, "");
+										CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gInfo.Serie, gInfo.Folio), "", 0, "Descarga OK", gInfo.Origen, "");
 									}
 								}
 								else
@@ -1063,7 +1064,7 @@ namespace AuditaNET.Forms
 							if (gmInfoList.Count > 0)
 							{
 								
-									using (xANC150010 xANC150010F = new xANC150010() { gMaestraInfoList = gmInfoList }) xANC150010F.ShowDialog();
+									using (xANC150010 xANC150010F = new xANC150010() { gMaestraInfoList = gmInfoList, gMaestraBal = m_gMaestraBAL, CurrentSatellite = (xANC110012.SatelliteType)CurrentSatellite }) xANC150010F.ShowDialog();
 									this.reloadData();
 								}
 							
