@@ -1070,9 +1070,10 @@ namespace AuditaNET.Forms
                                         // no line breaks or indentation between elements.
                                         newXML = System.Text.RegularExpressions.Regex.Replace(newXML, ">\\s+<", "><");
 
-                                        StreamWriter sw = new StreamWriter(System.IO.Path.Combine(FilePath, $"{m_gMaestraBAL.GetMaestraOutputFileName(info, OutputNameFormat)}.xml"));
-                                        sw.Write(newXML);
-                                        sw.Close();
+                                        using (StreamWriter sw = new StreamWriter(System.IO.Path.Combine(FilePath, $"{m_gMaestraBAL.GetMaestraOutputFileName(info, OutputNameFormat)}.xml")))
+                                        {
+                                            sw.Write(newXML);
+                                        }
 
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", info.Serie, info.Folio), "", 0, "Descarga OK", info.Origen, "");
                                     }
@@ -1157,13 +1158,13 @@ namespace AuditaNET.Forms
                                     if (fileAttachInfo != null && fileAttachInfo.Id > 0)
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(finalpath, fileAttachInfo.FileData);
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", $"{info.Serie}{info.Folio}.xml", "", 0, "Descarga OK", info.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", $"{info.Serie}{info.Folio}.pdf", "", 0, "Descarga OK", info.Origen, "");
                                     }
                                 }
                                 else
                                 {
                                     CLS_ReportBAL reportBal = new CLS_ReportBAL();
-                                    CLS_ReportInfo reportInfo = string.Compare(info.Origen, "Recibos de Nómina") == 0 ? reportBal.GetReport(ReportNameRecibo) : reportBal.GetReport(ReportNameComprobante);
+                                    CLS_ReportInfo reportInfo = string.Compare(info.Origen.Trim(), "Recibos de Nómina") == 0 ? reportBal.GetReport(ReportNameRecibo) : reportBal.GetReport(ReportNameComprobante);
                                     if (reportInfo == null)
                                         throw new Exception("No se encuentra el reporte");
 
@@ -1337,6 +1338,8 @@ namespace AuditaNET.Forms
                             using (xANC150010 frm = new xANC150010())
                             {
                                 frm.gMaestraInfoList = Infos;
+                                frm.gMaestraBal = m_gMaestraBAL;
+                                frm.CurrentSatellite = (xANC110012.SatelliteType)CurrentSatellite;
                                 frm.ShowDialog();
                             }
 
