@@ -412,9 +412,9 @@ namespace AuditaNET.Forms
             // by ref to the query. All UI changes go through CallBack events instead of touching
             // controls directly.
             SqlConnection ConexionAuxiliar = new SqlConnection(CONFIG.CONN_STRING_BOOK);
-            ConexionAuxiliar.Open();
             try
             {
+                ConexionAuxiliar.Open();
                 
                 Stopwatch stopWatch = new Stopwatch();
                 stopWatch.Start();
@@ -570,6 +570,7 @@ namespace AuditaNET.Forms
             }
             catch (Exception exc)
             {
+                bEnableEvents = true;
                 MessageBox.Show("SearchSimpleButton_Click: " + exc.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             }
         }
