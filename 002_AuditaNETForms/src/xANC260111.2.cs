@@ -65,7 +65,8 @@ namespace AuditaNET.Forms
 
                     // The checkbox selector must exist before any handler runs, because every
                     // action reads the selected rows through it.
-                    TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);                    
+                    if (TempGridCheckMarkSelection == null)
+                        TempGridCheckMarkSelection = new GridCheckBoxRowSelector(ImportGrid1View);                    
                     FormNameBarStaticItem.Caption = Name;
                     loadActualDate();
                     ActDesButton();
@@ -76,15 +77,20 @@ namespace AuditaNET.Forms
                     restoreGridLayout.RestoreDevexpressLayout(Name, ((int)CurrentSatellite).ToString(), ImportGrid1View);                    
 
                     //Carga los permisos del usuario
+                    OrigenlabelControl.Text = string.Empty;
                     LoadUserPermissions();
                     
                     //Eventos usados por el hilo secundario para comunicarse con el principal
-                    CallBack = new CLS_BackgroundCallBack();
-                    // Background work reports back through this callback, and EventCallBackGral
-                    // runs each step on the form.
-                    CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(this.EventCallBackGral);
+                    if (CallBack == null)
+                    {
+                        CallBack = new CLS_BackgroundCallBack();
+                        // Background work reports back through this callback, and EventCallBackGral
+                        // runs each step on the form. It is created on the first Load only;
+                        // reloadData calls Load again.
+                        CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(this.EventCallBackGral);
 
-                    LoadingSplash = new CTRL_LoadingSplash(this);
+                        LoadingSplash = new CTRL_LoadingSplash(this);
+                    }
 
 
                     // The satellite decides which field-name sets, data access classes,
@@ -184,8 +190,8 @@ namespace AuditaNET.Forms
                 // update the page count.
                 PagActual.Text = "1";
                 CantPag.Text = "1";
-                // bEnableEvents is not restored here. The background steps NOWAITGRID, ERROR,
-                // FINISHED or FINALLY restore it.
+                // bEnableEvents is not restored here. SEACH's catch or the background steps
+                // NOWAITGRID, ERROR, FINISHED or FINALLY restore it.
                 SEACH();
             }
         }
@@ -417,8 +423,14 @@ namespace AuditaNET.Forms
                         // id passed here must match the one passed to DeleteQRCode.
                         if (comprobante != null)
                             cbql.BuildAndInsertQRCode(idSatelite, Maestra.ID, Maestra.Total, Maestra.TipoDeCambio, Maestra.VersionCFDI,comprobante.SelloCFD, Maestra.RFCEmisor, Maestra.RFCReceptor, Maestra.uuid,2);
+                        try
+                        {
                             reporte.PerformReport(reportInfo.Id, selectView, 0);
-                        cbql.DeleteQRCode(idSatelite, Maestra.ID);
+                        }
+                        finally
+                        {
+                            cbql.DeleteQRCode(idSatelite, Maestra.ID);
+                        }
                         TempGridCheckMarkSelection.ClearSelection();
                     }
                 }
@@ -585,6 +597,8 @@ namespace AuditaNET.Forms
                                     
                                 if (comprobante != null)
                                     cbql.BuildAndInsertQRCode(idSatelite, Maestra.ID, Maestra.Total, Maestra.TipoDeCambio, Maestra.VersionCFDI,comprobante.SelloCFD, Maestra.RFCEmisor, Maestra.RFCReceptor, Maestra.uuid,2);
+                                try
+                                {
                                 // A record that already has a stored PDF attachment (IdPDF > 0) is
                                 // written out as-is. Otherwise, a PDF is exported from the
                                 // matching report.
@@ -598,7 +612,7 @@ namespace AuditaNET.Forms
                                     if((FileAttachInfo != null )&& (FileAttachInfo.Id > 0))
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(FinalSavePath, FileAttachInfo.FileData);
-                                        LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.TipoComprobante, "");
+                                        LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.pdf", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.Origen, "");
                                     }
                                 }
                                 else
@@ -611,9 +625,13 @@ namespace AuditaNET.Forms
                                     rep2.SetParameterValue("@gMaestraIds", Maestra.ID.ToString());
                                     rep2.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, FinalSavePath);
                                 }
+                                }
+                                finally
+                                {
                                 // The QR row is removed for every record, whether the PDF came
                                 // from an attachment or from the report export.
                                 cbql.DeleteQRCode(idSatelite, Maestra.ID);
+                                }
                             }
                             }
                             finally
