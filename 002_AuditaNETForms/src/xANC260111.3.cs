@@ -62,6 +62,8 @@ namespace AuditaNET.Forms
                                 {
                                     // Variables globales
                                     msgBoxForm.gMaestraInfoList = L;
+                                    msgBoxForm.gMaestraBal = m_gMaestraBAL;
+                                    msgBoxForm.CurrentSatellite = (xANC110012.SatelliteType)CurrentSatellite;
 
 
                                     msgBoxForm.ShowDialog();
