@@ -178,6 +178,7 @@ namespace AuditaNET.Forms
         {
             try
             {
+                OrigenlabelControl.Text = string.Empty;
                 CLS_PermissionBAL permission = new CLS_PermissionBAL();
                 CLS_PERMISOS permisos = permission.GetUserPermissionsOverAuditaNet();
                 
@@ -579,8 +580,7 @@ namespace AuditaNET.Forms
                         i1.SummaryItem.FieldName = i1.FieldName;
                         i1.SummaryItem.DisplayFormat = "{0:C}";
                         i1.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum;
-                        // The unbound data handler is attached once for each tax column added on
-                        // each call.
+                        ImportGrid1View.CustomUnboundColumnData -= ImportGrid1View_CustomUnboundColumnData;
                         ImportGrid1View.CustomUnboundColumnData += ImportGrid1View_CustomUnboundColumnData;
                         columnasNuevas.Add(i1.FieldName);
                     }
@@ -1305,6 +1305,8 @@ namespace AuditaNET.Forms
                                 {
 
                                     frm.gMaestraInfoList = list;
+                                    frm.gMaestraBal = m_gMaestraBAL;
+                                    frm.CurrentSatellite = xANC110012.SatelliteType.AuditaNET;
                                     frm.ShowDialog();
                                 }
 
