@@ -639,6 +639,7 @@ namespace AuditaNET.Forms
                             newColumn.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum;
 
                             //adding handlers
+                            ImportGrid1View.CustomUnboundColumnData -= new CustomColumnDataEventHandler(ImportGrid1View_CustomUnboundColumnData);
                             ImportGrid1View.CustomUnboundColumnData += new CustomColumnDataEventHandler(ImportGrid1View_CustomUnboundColumnData);
                             this.columnasNuevas.Add(newColumn.FieldName);
 
@@ -1069,6 +1070,8 @@ namespace AuditaNET.Forms
                                 using (xANC150010 _xANC150010 = new xANC150010())
                                 {
                                     _xANC150010.gMaestraInfoList = gMaestraInfoList;
+                                    _xANC150010.gMaestraBal = m_gMaestraBAL;
+                                    _xANC150010.CurrentSatellite = xANC110012.SatelliteType.AuditaNET;
                                     _xANC150010.ShowDialog();
                                 }
                                 reloadData();
