@@ -31,7 +31,11 @@ namespace AuditaNET.Forms
                 {
                     case "ERROR":
                         {
+                            SetProgramMessage(string.Empty);
+                            LoadingSplash.Hide();
+                            ctrL_GeneralAgrupacion1.pivot.Enabled = true;
                             MessageBox.Show(string.Format("El proceso terminó con error: {0}", e.Response.MssgError), "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                            bEnableEvents = true;
                             break;
                         }
 
@@ -86,6 +90,7 @@ namespace AuditaNET.Forms
                         {
                             SetProgramMessage(string.Empty);
                             LoadingSplash.Hide();
+                            ctrL_GeneralAgrupacion1.pivot.Enabled = true;
                             MessageBox.Show(string.Format("El proceso terminó con error: {0}", e.Response.MssgError), "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                             bEnableEvents = true;
                             break;
@@ -150,6 +155,7 @@ namespace AuditaNET.Forms
                                             col.SummaryItem.FieldName = col.FieldName;
                                             col.SummaryItem.DisplayFormat = "{0:C}";
                                             col.SummaryItem.SummaryType = DevExpress.Data.SummaryItemType.Sum;
+                                            ImportGrid1View.CustomUnboundColumnData -= new DevExpress.XtraGrid.Views.Base.CustomColumnDataEventHandler(ImportGrid1View_CustomUnboundColumnData);
                                             ImportGrid1View.CustomUnboundColumnData += new DevExpress.XtraGrid.Views.Base.CustomColumnDataEventHandler(ImportGrid1View_CustomUnboundColumnData);
                                             // Added tax columns are recorded in columnasNuevas.
                                             columnasNuevas.Add(col.FieldName);
