@@ -151,7 +151,7 @@ namespace AuditaNET.Forms
                 // Without either per[5] or per[2], payroll rows are dropped from the grid. If no
                 // rows remain, LOADGRID is not fired again, so the grid keeps the null source set
                 // before the query and shows nothing.
-                if (!per[5] && !per[2])
+                if (per == null || (!per[5] && !per[2]))
                 {
                     DataRow[] rows = dtComprobantes.Select("Origen<>'Recibos de Nómina'");
                     if (rows.Length > 0)
@@ -184,10 +184,10 @@ namespace AuditaNET.Forms
 
                 // Totals are recomputed only for users with at least one of these flags; otherwise
                 // the labels keep their previous values.
-                if (per[0] 
+                if (per != null && (per[0] 
                     || per[1] 
                     || per[2] 
-                    || per[5])
+                    || per[5]))
                 {
                     CallBack.FireEvent(new LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo
                     {
