@@ -256,7 +256,7 @@ namespace AuditaNET.Forms
                                         l_objReportDocument = null;
 
                                         //Guarda en bitacora
-                                        CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de PDF", string.Format("{0}-{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.Origen, "");
+                                        CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                     }
                                     catch (Exception ex)
                                     {
@@ -454,6 +454,8 @@ namespace AuditaNET.Forms
                                 using (xANC150010 l_ANC150010EF = new xANC150010())
                                 {
                                     l_ANC150010EF.gMaestraInfoList = gMaestraInfoList;
+                                    l_ANC150010EF.gMaestraBal = m_gMaestraBAL;
+                                    l_ANC150010EF.CurrentSatellite = xANC110012.SatelliteType.AuditaNET;
                                     l_ANC150010EF.ShowDialog();
                                 }
 
