@@ -142,6 +142,8 @@ namespace AuditaNET.Forms
                         if (!string.IsNullOrEmpty(Ids))
                         {
                             CLS_Report objCLSReport = new CLS_Report();
+                            try
+                            {
                             if (!string.IsNullOrEmpty(IdsRecibos))
                             {
                                 ReportInfo = ReportBAL.GetReport(CurrentSettings.ReportNamegRecibos);
@@ -154,9 +156,13 @@ namespace AuditaNET.Forms
                                 if (ReportInfo == null) { throw new Exception("No se ha encontrado el reporte."); }
                                 objCLSReport.PerformReport(ReportInfo.Id, new ArrayList { IdsComprobantes }, 0);
                             }
-                            // Runs only after PerformReport returns, with the same joined id list
+                            }
+                            finally
+                            {
+                            // Runs also when PerformReport throws, with the same joined id list
                             // that was used to insert the codes.
                             QRCodeBAL.DeleteQRCode(BookId, Ids);                                                                          
+                            }
                         }
                         // The selection is cleared only when printing finishes without an
                         // exception. On failure the checks stay set, so the user can retry.
@@ -615,10 +621,7 @@ namespace AuditaNET.Forms
                                                     if (OFile != null && OFile.Id > 0)
                                                     {
                                                         CLS_FileAccess.WriteFile(strFilePath, OFile.FileData);
-                                                        // The log entry records Serie and Folio with an
-                                                        // ".xml" extension, even though this step writes the
-                                                        // PDF.
-                                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.TipoComprobante, "");
+                                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", Maestra.Serie, Maestra.Folio), "", 0, "Descarga OK", Maestra.Origen, "");
                                                     }
                                                     else { ErroresPDF++; }
                                                 }
