@@ -439,7 +439,7 @@ namespace AuditaNET.Forms
                             return;
                         }
 
-                        if (string.IsNullOrEmpty(MonthComboBoxEdit.SelectedItem.ToString()))
+                        if (MonthComboBoxEdit.SelectedItem == null || string.IsNullOrEmpty(MonthComboBoxEdit.SelectedItem.ToString()))
                         {
                             MessageBox.Show("Debe establecer un mes.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
 
@@ -642,6 +642,9 @@ namespace AuditaNET.Forms
                     // Entries in the list may come quoted, so quotes are stripped before comparing
                     // with OrigenesConsultados names.
                     string[] arrOrigenes = origenes.Split(',');
+                    // An origin is marked as queried only after every origin loaded, so one whose load
+                    // failed is queried again on the next selection.
+                    var consultados = new List<string>();
                     for (int iO = 0; iO < arrOrigenes.Length; iO++)
                     {
                         string origen = arrOrigenes[iO];
@@ -649,7 +652,7 @@ namespace AuditaNET.Forms
                         //aqui vamos a cargar los archivos del mes y año selecionados
                         if (OrigenesConsultados.Exists(x => x.Nombre == origen.Replace("'", string.Empty) && !x.Consultado))
                         {
-                            this.UpdateOrigen(origen.Replace("'", string.Empty));
+                            consultados.Add(origen.Replace("'", string.Empty));
 
                             // The configuration is read again for each origin, so a change to the
                             // fuel statement setting takes effect on the next load without
@@ -670,6 +673,7 @@ namespace AuditaNET.Forms
                             m_gMaestraCancList.AddRange(List.FindAll(x => x.Cancelado == true));
                         }
                     }
+                    consultados.ForEach(UpdateOrigen);
                 }
 
                 // The UI handler reads the results by these keys, so renaming any of them breaks
