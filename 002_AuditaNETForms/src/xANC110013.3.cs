@@ -59,7 +59,11 @@ namespace AuditaNET.Forms
 				switch (e.Response.StepCustom)
 				{
 				case "ERROR":
+					SetProgramMessage(string.Empty);
+					LoadingSplash.Hide();
+					ctrL_GeneralAgrupacion1.pivot.Enabled = true;
 					MessageBox.Show($"El proceso terminó con error: {e.Response.MssgError}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+					bEnableEvents = true;
 					break;
 				case "MESSAGE":
 					SetProgramMessage(e.Response.StrValue);
@@ -98,6 +102,7 @@ namespace AuditaNET.Forms
 				case "ERROR":
 					SetProgramMessage(string.Empty);
 					LoadingSplash.Hide();
+					ctrL_GeneralAgrupacion1.pivot.Enabled = true;
 					MessageBox.Show($"El proceso terminó con error: {e.Response.MssgError}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 					bEnableEvents = true;
 					break;
@@ -189,6 +194,7 @@ namespace AuditaNET.Forms
 							string _oriOld = string.Empty;
 							string lastOri = string.Empty;
 							TempGridCheckMarkSelection.ClearSelection();
+							TrabajadoresZalbenobarButtonItem.Enabled = false;
 							List<CLS_gMaestraInfo> tmpList = new List<CLS_gMaestraInfo>();
 							// Reverses the control's own list in place, so groups are added to
 							// tmpList in the opposite order to the one the control holds, and the
@@ -204,15 +210,11 @@ namespace AuditaNET.Forms
 								{
 									foreach (CLS_gMaestraInfo item in gMaestraGroup)
 									{
-										// The button state is overwritten for each row, so it ends
-										// up reflecting only the last row processed.
+										// The button is enabled when any row is an "egreso"
+										// payroll receipt.
 										if (item.Origen.Trim() == "Recibos de Nómina" && string.Equals(item.TipoComprobante, "egreso"))
 										{
 											TrabajadoresZalbenobarButtonItem.Enabled = true;
-										}
-										else
-										{
-											TrabajadoresZalbenobarButtonItem.Enabled = false;
 										}
 										// The flag keeps amounts from being converted twice when
 										// the same objects come back in a later callback.
