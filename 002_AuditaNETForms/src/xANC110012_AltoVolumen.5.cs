@@ -119,7 +119,7 @@ namespace AuditaNET.Forms {
                                     if (file != null && file.Id > 0) {
 
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(filehandle, file.FileData);
-                                        LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", resultado.Serie, resultado.Folio), "", 0, "Descarga OK", resultado.TipoComprobante, "");
+                                        LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.pdf", resultado.Serie, resultado.Folio), "", 0, "Descarga OK", resultado.Origen, "");
                                     }
                                     else tmpErrores = String.Format("No se pudo obtener el PDF de la factura con UUID [{0}]", resultado.uuid);
                                 }
