@@ -215,9 +215,7 @@ namespace AuditaNET.Forms
 									if (oFileAttach != null && oFileAttach.Id > 0)
 									{
 										LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(sPathFile, oFileAttach.FileData);
-										// The log entry names the file as Serie followed by Folio
-										// with an ".xml" suffix, even though a PDF is written.
-										CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", oMaestra.Serie, oMaestra.Folio), "", 0, "Descarga OK", oMaestra.TipoComprobante, "");
+										CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", oMaestra.Serie, oMaestra.Folio), "", 0, "Descarga OK", oMaestra.Origen, "");
 									}
 								}
 								else
