@@ -671,7 +671,7 @@ namespace AuditaNET.Forms
                                     if (fa != null && fa.Id > 0)
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(pdf_filename, fa.FileData);
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", $"{gMaestraInfo.Serie}{gMaestraInfo.Folio}.xml", "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", $"{gMaestraInfo.Serie}{gMaestraInfo.Folio}.pdf", "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                     }
                                 }
                                 else
