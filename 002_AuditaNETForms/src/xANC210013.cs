@@ -577,7 +577,7 @@ namespace AuditaNET.Forms
                     SATBrowser.Document.GetElementById(minuto2).SetAttribute("value", lastDate.Minute.ToString());
                     SATBrowser.Document.GetElementById(segundo2).SetAttribute("value", lastDate.Second.ToString());
 
-                    if (ComplementoComboBox.Text != "" && ComplementoComboBox.SelectedValue != null || ComplementoComboBox.SelectedValue.ToString() != "0")
+                    if (ComplementoComboBox.Text != "" && ComplementoComboBox.SelectedValue != null && ComplementoComboBox.SelectedValue.ToString() != "0")
                     {
                         SATBrowser.Document.GetElementById(Complemento).SetAttribute("value", ComplementoComboBox.SelectedValue.ToString());
                     }
@@ -917,7 +917,7 @@ namespace AuditaNET.Forms
                     SATBrowser.Document.GetElementById(minuto2).SetAttribute("value", lastDate.Minute.ToString());
                     SATBrowser.Document.GetElementById(segundo2).SetAttribute("value", lastDate.Second.ToString());
 
-                    if (ComplementoComboBox.Text != "" && ComplementoComboBox.SelectedValue != null || ComplementoComboBox.SelectedValue.ToString() != "0")
+                    if (ComplementoComboBox.Text != "" && ComplementoComboBox.SelectedValue != null && ComplementoComboBox.SelectedValue.ToString() != "0")
                     {
                         SATBrowser.Document.GetElementById(Complemento).SetAttribute("value", ComplementoComboBox.SelectedValue.ToString());
                     }
