@@ -115,15 +115,19 @@ namespace AuditaNET.Forms
                             fileWatcher.EnableRaisingEvents = false;
                             fileWatcher.Created -= onCreated;
                             fileWatcher.Dispose();
+                            // The counter restarts at zero so the next run's progress does not
+                            // continue from this one.
+                            rowIndex = 0;
                         }
-                        // The counter restarts at zero so the next run's progress does not
-                        // continue from this one.
-                        rowIndex = 0;
                     }
                     else
                     {
                         throw new Exception("No se pudo comprobar la conexión al SAT");
                     }
+                }
+                else
+                {
+                    throw new Exception("No se pudo comprobar la conexión al SAT");
                 }
             }
             else
@@ -197,12 +201,6 @@ namespace AuditaNET.Forms
                     // for an empty folder.
                     folder = "";   // no hay nada que descargar
                 }
-            }
-            catch (Exception e)
-            {
-                // Errors are shown with the stack trace and swallowed, so folder may hold a
-                // partial download and the caller still continues.
-                MessageBox.Show(e.Message + Environment.NewLine + e.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
             finally
             {
@@ -1189,8 +1187,8 @@ namespace AuditaNET.Forms
             {
                 String folder = "";
 
-                // An empty folder comes back when nothing was listed or the download failed. That
-                // value is passed on to StartImport unchanged.
+                // An empty folder comes back when nothing was listed, and a failed download throws.
+                // The folder is passed on to StartImport unchanged.
                 downloadComprobantes(out folder);
                 // Procesar el XML
                 //IMPORT
