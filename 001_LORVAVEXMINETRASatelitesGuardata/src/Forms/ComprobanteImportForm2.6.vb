@@ -170,7 +170,6 @@ Namespace Forms
                     writer.Write($"{DateTime.Now} [{type}]:{Message}")
                     writer.WriteLine()
                     writer.Flush()
-                    writer.Close()
                 End Using
             Catch
             End Try
