@@ -117,8 +117,6 @@ Public Class GeneralSettingsForm
                     End If
                 End If
             End If
-        Catch ex As Exception
-            Throw
         Finally
             XtraProgressControl1.Visible = False
             If SplashScreenManager1.IsSplashFormVisible Then Me.SplashScreenManager1.CloseWaitForm()
