@@ -165,18 +165,17 @@ Partial Public Class DiotReportForm
 
     Private Sub FacturasPivotGridControl_CellDoubleClick(ByVal sender As Object, ByVal e As PivotCellEventArgs)
         ' To display real data, use the CreateDrillDownDataSource method of the selected cell.
-        Dim drillDownForm As XtraForm = Nothing
         Try
             Dim dataSource = e.CreateDrillDownDataSource()
             ' To display the underlying data, create a custom form to host the grid control,
             ' bind the grid control to the data source and show the form.
-            drillDownForm = CreateDrillDownForm(dataSource)
-            drillDownForm.ShowDialog()
-            ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
-            drillDownForm.Dispose()
+            ' A form shown with ShowDialog is not disposed when it closes, so Using disposes it,
+            ' also when an error is raised.
+            Using drillDownForm As XtraForm = CreateDrillDownForm(dataSource)
+                drillDownForm.ShowDialog()
+            End Using
         Catch ex As Exception
-            ' Errors release the form and are shown to the user.
-            If drillDownForm IsNot Nothing Then drillDownForm.Dispose()
+            ' Errors are shown to the user.
             MessageBox.Show(String.Format("FacturasPivotGridControl_CellDoubleClick: {0}", ex.Message), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
