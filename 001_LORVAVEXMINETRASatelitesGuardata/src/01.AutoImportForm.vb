@@ -152,7 +152,6 @@ Partial Public NotInheritable Class AutoImportForm
             firstConnection = String.Empty
             secondConnection = String.Empty
             ' A failure while loading companies stops the row; it is not imported.
-            Try
                 companies = ls_ComConBAL.GetEntityObjects()
 
                 ' If both RFC columns match companies in different databases, the same row is
@@ -166,9 +165,6 @@ Partial Public NotInheritable Class AutoImportForm
                         secondConnection = items.Conn
                     End If
                 Next
-            Catch
-                Throw
-            End Try
 
             ' No matching company means the row goes to whatever connection is already active.
             If firstConnection = String.Empty AndAlso secondConnection = String.Empty Then
