@@ -261,9 +261,7 @@ Public NotInheritable Class PrincipalMenuOptions
                     Dim dateText As String = String.Empty
                     Dim noteText As String = String.Empty
                     If Me.ParameterList IsNot Nothing AndAlso Me.ParameterList.Count > 0 Then
-                        If Me.ParameterList.Count > 0 Then
-                            dateText = Me.ParameterList(0)
-                        End If
+                        dateText = Me.ParameterList(0)
                         noteText = Me.ParameterList.Last()
                         Me.ShowDatedNote(dateText, noteText)
                     Else
