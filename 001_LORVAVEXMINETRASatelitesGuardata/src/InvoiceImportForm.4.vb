@@ -451,10 +451,10 @@ Partial Public NotInheritable Class InvoiceImportForm
         End If
 
         gmaestraobj = CLS_IoXMLBAL.CreategMaestraObject(drv)
-        ' The master id comes from the grid row's gmaestra column.
-        If gmaestraobj IsNot Nothing Then gmaestraobj.ID = CInt(drv("gmaestra"))
 
         If gmaestraobj IsNot Nothing Then
+            ' The master id comes from the grid row's gmaestra column.
+            gmaestraobj.ID = CInt(drv("gmaestra"))
             vigente = True
             Dim encontrado As Boolean = False
 
