@@ -744,7 +744,7 @@ Partial Public NotInheritable Class BookExportForm
                             If Not String.IsNullOrEmpty(insertResult) Then
                                 Throw New Exception(insertResult)
                             End If
-                            If String.IsNullOrEmpty(insertResult) AndAlso chk_procesar.Checked Then
+                            If chk_procesar.Checked Then
                                 ProcessRows(maestraSchema)
                             End If
 
