@@ -95,8 +95,7 @@ Partial Public NotInheritable Class AutoImportForm
             If Not IsMultiempresaUsingDepartment Then MessageBox.Show(ex.Message + BREAK_LINE + ex.StackTrace, TIT_ERRORPROC, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
             ' Events are re-enabled even after a failure, so the form stays usable; the start
-            ' guard stays off.
-            bStart = False
+            ' guard, cleared before Try, stays off.
             bEnableEvents = True
             SetProgramMessage(String.Empty)
             Cursor = Cursors.Default
