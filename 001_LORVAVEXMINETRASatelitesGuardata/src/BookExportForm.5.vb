@@ -535,7 +535,7 @@ Partial Public NotInheritable Class BookExportForm
                                                 Next
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Add(newRowDetail)
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).BeginEdit()
-                                                bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).Item("FKrecibo") = bll.IdComprobante
+                                                newRowDetail.Item("FKrecibo") = bll.IdComprobante
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).Item(Column.ioXMLPK) = bll.IdComprobante
                                                 bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows(bll.BooksList.Find(Function(guardataBook) guardataBook.BookName = cfdComprobante.BookDetailName).DataContent.Rows.Count - 1).EndEdit()
                                             Next
