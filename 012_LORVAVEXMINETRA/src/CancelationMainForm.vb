@@ -216,7 +216,7 @@ Public NotInheritable Class CancelationMainForm
             If iInterval < 3000 Then
                 iInterval = 3000
             End If
-            Me.timer.Interval = CInt(iInterval)
+            Me.timer.Interval = iInterval
 
             Me.CheckNewInvoices()
         Catch exm As Exception
