@@ -778,11 +778,7 @@ namespace AuditaNET.Forms
                         oReport.connectionString = GLOBAL.CONFIG.SystemConnectionString;
                         oReport.PerformReport(gReportInfo.Id, arlWhere);
                         //eliminar Codigo QR
-                        for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
-                        {
-                            gMaestraInfo = this.TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
-                            qrBAL.DeleteQRCode(99, gMaestraInfo.ID);
-                        }
+                        qrBAL.DeleteQRCode(99, tempIds);
                         //limpiar la seleccion
                         this.TempGridCheckMarkSelection.ClearSelection();
                     }

@@ -336,11 +336,7 @@ namespace AuditaNET.Forms
                             tm_Grp_Report.connectionString = CONFIG.SystemConnectionString;
                             tm_Grp_Report.PerformReport(ReportInfo.Id, reportIds, 0);
 
-                            for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
-                            {
-                                gMaestraInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
-                                QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
-                            }
+                            QRCodeBAL.DeleteQRCode(99, ids);
 
                             TempGridCheckMarkSelection.ClearSelection();
                         }
