@@ -745,6 +745,7 @@ namespace AuditaNET.Forms
                         // Inicializar las Hashable del QRcode
                         ArrayList arlWhere = new ArrayList();
                         string tempIds = string.Empty;
+                        CLS_QRCodeBAL qrBAL = new CLS_QRCodeBAL();
                         for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
                         {
                             gMaestraInfo = this.TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
@@ -757,14 +758,7 @@ namespace AuditaNET.Forms
                             {
                                 tempIds = string.Format("{0},{1}", tempIds, gMaestraInfo.ID);
                             }
-                        }
-                        // agregar los Id a la propiedad del los parámetros
-                        arlWhere.Add(tempIds);
-                        // Obtener el objeto del gComprobante del banco de datos.
-                        CLS_QRCodeBAL qrBAL = new CLS_QRCodeBAL();
-                        for (int i = 0; i < this.TempGridCheckMarkSelection.SelectedCount; i++)
-                        {
-                            gMaestraInfo = this.TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
+                            // Obtener el objeto del gComprobante del banco de datos.
                             CLS_gComprobanteInfo gComprobanteInfo = new CLS_gComprobanteInfo();
                             gComprobanteInfo = new CLS_gComproanteSAT_BAL().GetEntityObject(gMaestraInfo.ID);
                             // Verificar si existe el objeto
@@ -773,6 +767,8 @@ namespace AuditaNET.Forms
                                 qrBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, (int)CLS_QRCodeBAL.QRCodeModesEnum.AUDITANETSAT);
                             }
                         }
+                        // agregar los Id a la propiedad del los parámetros
+                        arlWhere.Add(tempIds);
                         //mostrar el reporte
                         CLS_Report oReport = new CLS_Report();
                         oReport.connectionString = GLOBAL.CONFIG.SystemConnectionString;

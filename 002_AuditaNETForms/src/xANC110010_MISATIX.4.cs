@@ -297,11 +297,11 @@ namespace AuditaNET.Forms
 
                             ArrayList reportIds = new ArrayList();
                             string ids = string.Empty;
+                            CLS_QRCodeBAL QRCodeBAL = new CLS_QRCodeBAL();
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                // After the loop, gMaestraInfo refers to the last selected row.
-                                // The QR codes below are built and deleted for every selected
-                                // row, so each printed invoice gets its own.
+                                // A QR code is built for every selected row, so each printed
+                                // invoice gets its own; all are deleted after the report.
                                 gMaestraInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
                                 if (string.IsNullOrEmpty(ids))
                                 {
@@ -311,13 +311,6 @@ namespace AuditaNET.Forms
                                 {
                                     ids = string.Format("{0},{1}", ids, gMaestraInfo.ID);
                                 }
-                            }
-                            reportIds.Add(ids);
-
-                            CLS_QRCodeBAL QRCodeBAL = new CLS_QRCodeBAL();
-                            for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
-                            {
-                                gMaestraInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
                                 var comprobanteInfo = new CLS_gComprobanteInfo();
                                 comprobanteInfo = CurrentSettings_MISATIX.ComprobanteBAL.GetEntityObject(gMaestraInfo.ID);
                                 if (comprobanteInfo != null)
@@ -331,6 +324,7 @@ namespace AuditaNET.Forms
                                         gMaestraInfo.uuid, 2);
                                 }
                             }
+                            reportIds.Add(ids);
 
                             CLS_Report tm_Grp_Report = new CLS_Report();
                             tm_Grp_Report.connectionString = CONFIG.SystemConnectionString;
