@@ -325,7 +325,6 @@ namespace AuditaNET.Forms
 										using (StreamWriter sw = new StreamWriter(System.IO.Path.Combine(sPath, string.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(oMaestra, CurrentSettings.OutputNameFormat)))))
 										{
 											sw.Write(sXML);
-											sw.Close();
 										}
 
 										CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", oMaestra.Serie, oMaestra.Folio), "", 0, "Descarga OK", oMaestra.Origen, "");

@@ -97,7 +97,6 @@ namespace AuditaNET.Forms
                                         using (StreamWriter wr = new StreamWriter(Path.Combine(folderBrowserDialog.SelectedPath, string.Format("{0}.xml", gMaestraInfo.uuid))))
                                         {
                                             wr.Write(strXML);
-                                            wr.Close();
                                         }
 
                                         //Guarda en bitacora
