@@ -51,7 +51,6 @@ namespace AuditaNET.Forms
                         else
                         { ReportInfo = ReportBAL.GetReport(CurrentSettings.ReportNamegComprobante); }
                         if (ReportInfo == null) { throw new Exception("No se ha encontrado el reporte."); }
-                        ArrayList ArrayListIds = new ArrayList();
                         string Ids = string.Empty;
                         string IdsRecibos = string.Empty;
                         string IdsComprobantes = string.Empty;
@@ -131,9 +130,6 @@ namespace AuditaNET.Forms
                                 }
                             }
                         }
-                        // All printable ids go into a single comma-joined string, so the list
-                        // holds one element. For example, ids 12, 40 and 7 give "12,40,7".
-                        if (!string.IsNullOrEmpty(Ids)) { ArrayListIds.Add(Ids); }
                         // Both failure kinds are shown to the user as one total. Zero shows no
                         // message here, unlike the export handlers.
                         entero = ((nErrores + ErroresPDF));
