@@ -51,7 +51,6 @@ namespace AuditaNET.Forms
                                             using (var theFile = new System.IO.StreamWriter(System.IO.Path.Combine(carpeta, string.Format("{0}.xml", CurrentSettings.m_gMaestraBAL.GetMaestraOutputFileName(objGuardataInfo, CurrentSettings.OutputNameFormat)))))
                                             {
                                                 theFile.Write(contenidoXML);
-                                                theFile.Close();
                                             }
                                             LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", objGuardataInfo.Serie, objGuardataInfo.Folio), "", 0, "Descarga OK", objGuardataInfo.Origen, "");
                                         }

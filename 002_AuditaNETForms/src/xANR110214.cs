@@ -975,7 +975,6 @@ namespace AuditaNET.Forms
                                     using (System.IO.StreamWriter StreamWriter = new System.IO.StreamWriter(System.IO.Path.Combine(FolderBrowserDialog.SelectedPath, string.Format("{0}.xml", _gMaestraInfo.uuid))))
                                     {
                                         StreamWriter.Write(strResult);
-                                        StreamWriter.Close();
                                     }
 
                                     // One log entry is written per saved file, named by serie and

@@ -1023,7 +1023,6 @@ namespace AuditaNET.Forms
                                     using (StreamWriter SW = new StreamWriter(Path.Combine(FolderD.SelectedPath, string.Format("{0}.xml", outputFileName))))
                                     {
                                         SW.Write(sPropuse);
-                                        SW.Close();
                                     }
 
                                     CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio),
