@@ -624,7 +624,6 @@ namespace AuditaNET.Forms
                             // Rows gathered earlier for this day are dropped, so a timed-out day
                             // contributes nothing to TablaResultados.
                             resultados.Rows.Clear();
-                            presentarNoDescargados = true;
                             SATBrowser.Navigate(SATBrowser.Url);
                             if (NoDescargados == null)
                             {
@@ -956,7 +955,6 @@ namespace AuditaNET.Forms
                             falloBusquedaBandera = true;
 
                             resultados.Rows.Clear();
-                            presentarNoDescargados = true;
                             SATBrowser.Navigate(SATBrowser.Url);
                             return resultados;
                         }
