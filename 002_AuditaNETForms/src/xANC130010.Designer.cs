@@ -51,18 +51,14 @@ namespace AuditaNET.Forms
         }
         private void DescargaDirectoriobuttonEdit1_ButtonClick(object sender, DevExpress.XtraEditors.Controls.ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                this.DescargaDirectoriobuttonEdit.Text = path;
+            SetPath(this.DescargaDirectoriobuttonEdit);
         }
         private void RespaldocomboBoxEdit_SelectedIndexChanged(object sender, System.EventArgs e)
         {
         }
         private void PathOutputbuttonEdit_ButtonClick(object sender, DevExpress.XtraEditors.Controls.ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                this.PathOutputbuttonEdit.Text = path;
+            SetPath(this.PathOutputbuttonEdit);
         }
     }
 }

@@ -48,8 +48,8 @@ namespace AuditaNET.Forms
         /// </summary>
         private string GetPath()
         {
-            // An empty string means the dialog was cancelled or failed. Callers keep the path
-            // already shown in their editor when the result is empty.
+            // An empty string means the dialog was cancelled or failed. SetPath then keeps the
+            // path already shown in the editor.
             try
             {
                 if (this.folderBrowserDialog1.ShowDialog() == DialogResult.OK)
@@ -62,6 +62,15 @@ namespace AuditaNET.Forms
             }
 
             return String.Empty;
+        }
+        /// <summary>
+        /// Puts the folder chosen in the dialog in the editor; a cancelled dialog keeps its path.
+        /// </summary>
+        private void SetPath(ButtonEdit editor)
+        {
+            string path = GetPath();
+            if (path.Length > 0)
+                editor.Text = path;
         }
         /// <summary>
         /// Obtiene la información de la configuración guardda.
@@ -264,32 +273,24 @@ namespace AuditaNET.Forms
         }
         private void FEmitidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                FEmitidasPathbuttonEdit.Text = path;
+            SetPath(FEmitidasPathbuttonEdit);
         }
 
         private void FRecibidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                FRecibidasPathbuttonEdit.Text = path;
+            SetPath(FRecibidasPathbuttonEdit);
 
         }
 
         private void REmitidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                REmitidasPathbuttonEdit.Text = path;
+            SetPath(REmitidasPathbuttonEdit);
 
         }
 
         private void RRecibidasPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                RRecibidasPathbuttonEdit.Text = path;
+            SetPath(RRecibidasPathbuttonEdit);
         }
 
         private void xANC130010_Load(object sender, EventArgs e)
@@ -429,25 +430,19 @@ namespace AuditaNET.Forms
 
         private void ImportXmlPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                ImportXmlPathbuttonEdit.Text = path;
+            SetPath(ImportXmlPathbuttonEdit);
         }
 
         private void ImportProcessedPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                ImportProcessedPathbuttonEdit.Text = path;
+            SetPath(ImportProcessedPathbuttonEdit);
         }
 
 
 
         private void ImportErrorPathbuttonEdit_ButtonClick(object sender, ButtonPressedEventArgs e)
         {
-            string path = GetPath();
-            if (path.Length > 0)
-                ImportErrorPathbuttonEdit.Text = path;
+            SetPath(ImportErrorPathbuttonEdit);
         }
 
         private void TipoFechaComboBoxEdit_SelectedIndexChanged(object sender, EventArgs e)
