@@ -170,14 +170,12 @@ namespace AuditaNET.Forms
 
         #region "Metodos"
 
-        private bool bOptionSucceeded;
-
         /// <summary>
         /// Ejecuta la opcion (formulaario/Operacion) solicitada.
         /// </summary>
-        private void ExcecuteOption(string Option)
+        private bool ExcecuteOption(string Option)
         {
-            bOptionSucceeded = false;
+            bool bOptionSucceeded = false;
             // Re-entrancy guard: bEnableEvents is cleared for the whole call, so a second menu
             // click that arrives while an option is still running (for example, one pumped by a
             // modal dialog) is ignored rather than opening a second module.
@@ -214,6 +212,7 @@ namespace AuditaNET.Forms
                     this.Cursor = Cursors.Default;
                 }
             }
+            return bOptionSucceeded;
         }
 
         /// <summary>
@@ -776,8 +775,7 @@ namespace AuditaNET.Forms
             try
             {
                 // The success message below is shown only when the option ran to completion.
-                ExcecuteOption("ANRH");
-                if (bOptionSucceeded)
+                if (ExcecuteOption("ANRH"))
                     MessageBox.Show("Proceso Completado Exitosamente", "Informacion.", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             }
             catch (Exception err)
