@@ -41,7 +41,6 @@ namespace AuditaNET.Forms
         private string ExternalConnectionString;
 
         private CLS_PagosERP LoadPagosERP;
-        private bool ImportFailed;
         private BOSAT.CLS_PagosERP_BAL PagosERPBAL;
         public bool SaveLog;
         public bool SaveResult { get; set; }
@@ -213,10 +212,8 @@ namespace AuditaNET.Forms
                             }
                         }
                         LoadPagosERP.CreateRowSQL(td);
-                        ImportData(origen);
-                        if (ImportFailed)
+                        if (!ImportData(origen))
                         {
-                            ImportFailed = false;
                             return;
                         }
                         // The external rows are marked only after ImportData has run for this
@@ -238,7 +235,7 @@ namespace AuditaNET.Forms
             if (!IsAutomatic) { MessageBox.Show(string.Format("Proceso finalizado {0}Importados: {1}", Environment.NewLine, TotalRowInserteds.ToString()), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information); }
         }
 
-        private void ImportData(string tipo = "")
+        private bool ImportData(string tipo = "")
         {
             try
             {
@@ -261,13 +258,14 @@ namespace AuditaNET.Forms
                     // A null layout table means CreateRowSQL produced nothing to import.
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED", MssgGral = "Tabla sin registros favor de cargar primero los datos" });
                 }
+                return true;
             }
             catch (Exception ex)
             {
                 // The error is reported through the callback rather than rethrown, and the import
-                // loop checks ImportFailed before marking the batch.
-                ImportFailed = true;
+                // loop checks the false return before marking the batch.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = String.Format("ImportData: {0}", ex.Message) });
+                return false;
             }
         }
         private void ImportarDatos()
