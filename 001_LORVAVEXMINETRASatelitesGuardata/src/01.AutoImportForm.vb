@@ -152,19 +152,19 @@ Partial Public NotInheritable Class AutoImportForm
             firstConnection = String.Empty
             secondConnection = String.Empty
             ' A failure while loading companies stops the row; it is not imported.
-                companies = ls_ComConBAL.GetEntityObjects()
+            companies = ls_ComConBAL.GetEntityObjects()
 
-                ' If both RFC columns match companies in different databases, the same row is
-                ' imported twice, once into each database.
-                For Each items In companies
-                    If items.RFC = inDataRow("RFC_COLUMNA_1") Then
-                        firstConnection = items.Conn
-                    End If
+            ' If both RFC columns match companies in different databases, the same row is
+            ' imported twice, once into each database.
+            For Each items In companies
+                If items.RFC = inDataRow("RFC_COLUMNA_1") Then
+                    firstConnection = items.Conn
+                End If
 
-                    If items.RFC = inDataRow("RFC_COLUMNA_2") Then
-                        secondConnection = items.Conn
-                    End If
-                Next
+                If items.RFC = inDataRow("RFC_COLUMNA_2") Then
+                    secondConnection = items.Conn
+                End If
+            Next
 
             ' No matching company means the row goes to whatever connection is already active.
             If firstConnection = String.Empty AndAlso secondConnection = String.Empty Then

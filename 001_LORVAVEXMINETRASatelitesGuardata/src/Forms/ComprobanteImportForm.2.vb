@@ -340,24 +340,18 @@ Partial Public Class ComprobanteImportForm
         Dim Cconn As String = ""
         Dim Rconn As String = ""
 
-        Try
+        lstEmpresas = BAL.getEntityObjects
 
-            lstEmpresas = BAL.getEntityObjects
-
-            ' When several registered companies share an RFC, the last match in the list wins for
-            ' that side.
-            For Each i As CLS_CompConInfo In lstEmpresas
-                If i.RFC = Row.Item("RFCEmisor") Then
-                    Cconn = i.Conn
-                End If
-                If i.RFC = Row.Item("RFCReceptor") Then
-                    Rconn = i.Conn
-                End If
-            Next
-
-        Catch ex As Exception
-            Throw
-        End Try
+        ' When several registered companies share an RFC, the last match in the list wins for
+        ' that side.
+        For Each i As CLS_CompConInfo In lstEmpresas
+            If i.RFC = Row.Item("RFCEmisor") Then
+                Cconn = i.Conn
+            End If
+            If i.RFC = Row.Item("RFCReceptor") Then
+                Rconn = i.Conn
+            End If
+        Next
 
         Try
             ' If neither RFC belongs to a registered company, the record is imported once into the

@@ -518,21 +518,16 @@ Partial Public Class ComprobanteImportForm2
             Dim connMinetra As String = ""
 
             ' A failure while loading the configuration stops the row; it is not imported.
-            Try
-                m_ComprobanteConfigInfo = m_CompConBAL.GetEntityObjects()
+            m_ComprobanteConfigInfo = m_CompConBAL.GetEntityObjects()
 
-                For Each itemConfig As CLS_CompConInfo In m_ComprobanteConfigInfo
+            For Each itemConfig As CLS_CompConInfo In m_ComprobanteConfigInfo
 
-                    ' Each RFC is compared against every configuration entry, so when several
-                    ' entries share an RFC the last one in the list wins.
-                    If itemConfig.RFC = row.Item("RFCEmisor") Then connProcnasa = itemConfig.Conn
-                    If itemConfig.RFC = row.Item("RFCReceptor") Then connMinetra = itemConfig.Conn
+                ' Each RFC is compared against every configuration entry, so when several
+                ' entries share an RFC the last one in the list wins.
+                If itemConfig.RFC = row.Item("RFCEmisor") Then connProcnasa = itemConfig.Conn
+                If itemConfig.RFC = row.Item("RFCReceptor") Then connMinetra = itemConfig.Conn
 
-                Next
-
-            Catch ex As Exception
-                Throw
-            End Try
+            Next
 
             ' When neither RFC matches a configured company, the row is imported once with
             ' whatever connection is already current. When both issuer and receiver match, the

@@ -242,23 +242,19 @@ Partial Public Class GuardataImportForm2
         Dim listadoRFC = New CLS_ComConBAL()
         Dim listado As New List(Of Facturak.Entity.CLS_CompConInfo)
 
-        Try
-            listado = listadoRFC.GetEntityObjects
+        listado = listadoRFC.GetEntityObjects
 
-            For Each item In listado
-                ' If the list has the same tax ID more than once, the last matching entry's
-                ' connection wins.
-                If item.RFC = Row.Item("RFCEmisor") Then
-                    RFCConexion = item.Conn
-                End If
+        For Each item In listado
+            ' If the list has the same tax ID more than once, the last matching entry's
+            ' connection wins.
+            If item.RFC = Row.Item("RFCEmisor") Then
+                RFCConexion = item.Conn
+            End If
 
-                If item.RFC = Row.Item("RFCReceptor") Then
-                    ReceptorConexion = item.Conn
-                End If
-            Next
-        Catch ex As Exception
-            Throw
-        End Try
+            If item.RFC = Row.Item("RFCReceptor") Then
+                ReceptorConexion = item.Conn
+            End If
+        Next
         ' Import runs once per matching company: with the default connection when neither tax ID
         ' matches, and twice (issuer's database, then receiver's) when both match registered
         ' companies in different databases.

@@ -523,19 +523,15 @@ Public Class ImportInvoicesForm
         Dim lstComCon As New List(Of CLS_CompConInfo)
         Dim StringConEmisor As String = ""
         Dim StringConReceptor As String = ""
-        Try
-            lstComCon = comConBAL.GetEntityObjects()
-            For Each comConI As CLS_CompConInfo In lstComCon
-                If comConI.RFC = Row("RFCEmisor") Then
-                    StringConEmisor = comConI.Conn
-                End If
-                If comConI.RFC = Row("RFCReceptor") Then
-                    StringConReceptor = comConI.Conn
-                End If
-            Next
-        Catch ex As Exception
-            Throw
-        End Try
+        lstComCon = comConBAL.GetEntityObjects()
+        For Each comConI As CLS_CompConInfo In lstComCon
+            If comConI.RFC = Row("RFCEmisor") Then
+                StringConEmisor = comConI.Conn
+            End If
+            If comConI.RFC = Row("RFCReceptor") Then
+                StringConReceptor = comConI.Conn
+            End If
+        Next
 
         ' If neither RFC has its own company connection, the record goes to the current database.
         ' If the issuer and the receiver both match different databases, the record is imported

@@ -613,20 +613,16 @@ Public Class InvoiceImportForm
         Dim ce As String = ""
         Dim cr As String = ""
 
-        Try
-            comconcoll = comconBal.GetEntityObjects()
-            For Each item As CLS_CompConInfo In comconcoll
-                If item.RFC = Row("RFCEmisor") Then
-                    ce = item.Conn
-                End If
+        comconcoll = comconBal.GetEntityObjects()
+        For Each item As CLS_CompConInfo In comconcoll
+            If item.RFC = Row("RFCEmisor") Then
+                ce = item.Conn
+            End If
 
-                If item.RFC = Row("RFCReceptor") Then
-                    cr = item.Conn
-                End If
-            Next
-        Catch ex As Exception
-            Throw
-        End Try
+            If item.RFC = Row("RFCReceptor") Then
+                cr = item.Conn
+            End If
+        Next
 
         If ce = "" AndAlso cr = "" Then
             Import(Row, Counter, BitacoraInfo, ProcessedPath, ErrorPath)

@@ -769,23 +769,18 @@ Public Class xSYSALIX110112
         Dim ConnRFCEmisor As String = ""
         Dim ConnRFCReceptor As String = ""
 
-        Try
+        gpComConBAL = blComConBAL.GetEntityObjects()
 
-            gpComConBAL = blComConBAL.GetEntityObjects()
+        ' Later entries with the same RFC overwrite earlier ones, so the last match wins.
+        For Each gpComConInfo As CLS_CompConInfo In gpComConBAL
+            If gpComConInfo.RFC = Row("RFCEmisor") Then
+                ConnRFCEmisor = gpComConInfo.Conn
+            End If
+            If gpComConInfo.RFC = Row("RFCReceptor") Then
+                ConnRFCReceptor = gpComConInfo.Conn
+            End If
 
-            ' Later entries with the same RFC overwrite earlier ones, so the last match wins.
-            For Each gpComConInfo As CLS_CompConInfo In gpComConBAL
-                If gpComConInfo.RFC = Row("RFCEmisor") Then
-                    ConnRFCEmisor = gpComConInfo.Conn
-                End If
-                If gpComConInfo.RFC = Row("RFCReceptor") Then
-                    ConnRFCReceptor = gpComConInfo.Conn
-                End If
-
-            Next
-        Catch ex As Exception
-            Throw
-        End Try
+        Next
 
         ' The default connection is used only when neither RFC has its own connection. If both
         ' match different databases, the row is imported once into each database, and the status
