@@ -1258,12 +1258,12 @@ namespace AuditaNET.Forms
             }
         }
 
+        readonly object onCreatedLock = new object();
+
         /// <summary>
         /// Runs once per new .xml file in the download folder while the watcher is enabled.
         /// rowIndex counts these files.
         /// </summary>
-        readonly object onCreatedLock = new object();
-
         void onCreated(object sender, FileSystemEventArgs e)
         {
             lock (onCreatedLock)
