@@ -296,16 +296,17 @@ namespace AuditaNET.Forms.Grupos
                             //Abro el archivo
                             Process process = new Process();
                             process.StartInfo.FileName = _NewImagePath;
-                            bool started = process.Start();
-
                             // Blocks the form until the viewer process exits, so the temporary
                             // file can be deleted afterwards; a viewer already running gives no
-                            // process to wait for. A failed delete is ignored, for example when
-                            // the viewer still holds the file.
-                            if (started) process.WaitForExit();
-                            //Borro el archivo temporal
-                            try { File.Delete(_NewImagePath); }
-                            catch { }
+                            // process to wait for, and the file is left to it. A failed delete is
+                            // ignored, for example when the viewer still holds the file.
+                            if (process.Start())
+                            {
+                                process.WaitForExit();
+                                //Borro el archivo temporal
+                                try { File.Delete(_NewImagePath); }
+                                catch { }
+                            }
                         }
                     }                    
                 }
