@@ -38,6 +38,29 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
             return value == null ? null : value.Replace("'", "''");
         }
 
+        private static string QuoteIdentifier(string value) {
+            return value == null ? null : "[" + value.Replace("]", "]]") + "]";
+        }
+
+        private static string QuoteRfcList(string value) {
+            if (value == null) return null;
+            string[] parts = value.Split(',');
+            for (int i = 0; i < parts.Length; i++) {
+                string p = parts[i].Trim();
+                if (p.Length >= 2 && p[0] == '\'' && p[p.Length - 1] == '\'') p = p.Substring(1, p.Length - 2).Replace("''", "'");
+                parts[i] = string.Format("'{0}'", EscapeSql(p));
+            }
+            return string.Join(",", parts);
+        }
+
+        private static string ToIdList(string value) {
+            string[] parts = value.Split(',');
+            for (int i = 0; i < parts.Length; i++) {
+                parts[i] = long.Parse(parts[i].Trim()).ToString();
+            }
+            return string.Join(",", parts);
+        }
+
         /// <summary>
         /// Obtiene la lista de proveedores guardados en el libro eBook suppliers
         /// </summary>
@@ -138,14 +161,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                 SQL.AppendLine("insert into #fact_guardata select r.RFC, GM.NUM_DOC from #rfcsclientes r inner join " + this.HeaderTableNamegMaestra + " GM on r.RFC = GM.RFCReceptor where GM.NUM_DOC>0 and GM.Origen='Clientes'");
 
                 SQL.AppendLine("--Paso 4.Guardar en una tabla temporal todos los datos de las facturas encontradas en auditanet");
-                SQL.AppendLine("select cast((1) as bit) as IsAuditaNet, cast((0) as bit) as IsGuardata, GMS.NUM_DOC, SerieSAT, FolioSAT, FechaFacturacionSAT, FechaTimbradoSAT, RFCEmisorSAT as RFC, RazonSocialEmisorSAT,UUIDSAT,DescuentoSAT,");
+                SQL.AppendLine("select cast((1) as bit) as IsAuditaNet, cast((0) as bit) as IsGuardata, GMS.NUM_DOC, SerieSAT, FolioSAT, FechaFacturacionSAT, FechaTimbradoSAT, fa.RFC as RFC, RazonSocialEmisorSAT,UUIDSAT,DescuentoSAT,");
                 SQL.AppendLine("case when TipoComprobanteSAT = 'ingreso' then case when MonedaSAT = 'MXN' or isnull(TipoCambioSAT,0)= 0 then TotalSAT else TotalSAT* TipoCambioSAT end  else case when MonedaSAT = 'MXN'or isnull(TipoCambioSAT,0)= 0 then TotalSAT *-1 else TotalSAT* TipoCambioSAT *-1 end end as TotalSAT,");
                 SQL.AppendLine("MonedaSAT,VersionSAT,FormaDePagoSAT,MetodoDePagoSAT, cast((0) as bit) as Marcar,OrigenSAT AS Origen");
                 SQL.AppendLine("into #auditanet");
                 SQL.AppendLine("from #fact_auditanet fa inner join gMaestraSAT GMS on fa.NUM_DOC = GMS.NUM_DOC");
 
                 SQL.AppendLine("--Paso 5.Guardar en una tabla temporal todos los datos de las facturas encontradas en guardata");
-                SQL.AppendLine("select cast((0) as bit) as IsAuditaNet, cast((1) as bit) as IsGuardata, GM.NUM_DOC, Serie as SerieSAT, Folio as FolioSAT, FechaFacturacion as FechaFacturacionSAT, FechaTimbrado as FechaTimbradoSAT, RFCReceptor as RFC, RazonSocialReceptor as RazonSocialReceptorSAT,UUID as UUIDSAT, Descuento as DescuentoSAT,");
+                SQL.AppendLine("select cast((0) as bit) as IsAuditaNet, cast((1) as bit) as IsGuardata, GM.NUM_DOC, Serie as SerieSAT, Folio as FolioSAT, FechaFacturacion as FechaFacturacionSAT, FechaTimbrado as FechaTimbradoSAT, fg.RFC as RFC, RazonSocialReceptor as RazonSocialReceptorSAT,UUID as UUIDSAT, Descuento as DescuentoSAT,");
                 SQL.AppendLine("case when TipoComprobante = 'ingreso' then case when Moneda = 'MXN' or isnull(TipoCambio,0)= 0 then Total else Total* TipoCambio end  else case when Moneda = 'MXN'or isnull(TipoCambio,0)= 0 then Total *-1 else Total* TipoCambio *-1 end end as TotalSAT,");
                 SQL.AppendLine("Moneda, Version, FormaDePago, MetodoDePago, cast((0) as bit) as Marcar, GM.Origen AS Origen");
                 SQL.AppendLine("into #guardata");
@@ -425,7 +448,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                 HeaderTableName = maestra.GetHeaderTableName(BookName);
 
                 if (!string.IsNullOrEmpty(HeaderTableName)) {
-                    string sql = string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};", HeaderTableName, id);
+                    string sql = string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1}; SELECT @@ROWCOUNT;", HeaderTableName, id);
                     return Convert.ToInt32(SqlHelper.ExecuteScalar(sql, ConnectionString));
                 }
 
@@ -571,7 +594,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     }
 
                 } else {
-                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", Campo, EscapeSql(FHAINI), EscapeSql(FHAFIN));
+                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", QuoteIdentifier(Campo), EscapeSql(FHAINI), EscapeSql(FHAFIN));
                     if (Origen == "Todos") {
                         origen = " ";
                     } else {
@@ -690,7 +713,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                 string HeaderTableName = maestra.GetHeaderTableName(BookName);
                 List<CLS_EstatusInvestigacionInfo> investigacionInfos = new List<CLS_EstatusInvestigacionInfo>();
                 if (!string.IsNullOrEmpty(HeaderTableName)) {
-                    string sql = string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", HeaderTableName, EscapeSql(Estatus), ListaID);
+                    string sql = string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", HeaderTableName, EscapeSql(Estatus), ToIdList(ListaID));
                     return Convert.ToInt32(SqlHelper.ExecuteScalar(sql, ConnectionString));
                 } else {
                     return -1;
@@ -743,7 +766,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     SQL.AppendLine("set @ID =0");
                     SQL.AppendLine("set @RFC =''");
                     SQL.AppendLine("DECLARE #ListaNegra CURSOR FOR ");
-                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and  rfc in ({1})", HeaderTableName,ListaRFC));
+                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and  rfc in ({1})", HeaderTableName,QuoteRfcList(ListaRFC)));
                     SQL.AppendLine("OPEN #ListaNegra  ");
                     SQL.AppendLine("FETCH NEXT FROM #ListaNegra   ");
                     SQL.AppendLine("INTO @RFC");
@@ -806,7 +829,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     SQL.AppendLine("BEGIN  ");
                     SQL.AppendLine("insert into #Articulo69 ");
                     SQL.AppendLine(string.Format("select top 1 num_doc,rfc,RazonSocial,Tipo,Origen,'{0}',", EscapeSql(Empresa)));
-                    SQL.AppendLine(string.Format("EstatusInvestigacion,case when isnull(ULTIMOUSR ,'' )='' then USUARIO else ULTIMOUSR end , case when isnull(FHA_CAMBIO,'' )='' then FHA_ALTA else FHA_CAMBIO end,{0} ", Division));
+                    SQL.AppendLine(string.Format("EstatusInvestigacion,case when isnull(ULTIMOUSR ,'' )='' then USUARIO else ULTIMOUSR end , case when isnull(FHA_CAMBIO,'' )='' then FHA_ALTA else FHA_CAMBIO end,'{0}' ", EscapeSql(Division)));
 
                     SQL.AppendLine(string.Format("from {0} where num_doc>0 and RFC=@RFC order by FHA_ALTA desc", HeaderTableName));
 
@@ -898,7 +921,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     }
 
                 } else {
-                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", Campo, EscapeSql(FHAINI), EscapeSql(FHAFIN));
+                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", QuoteIdentifier(Campo), EscapeSql(FHAINI), EscapeSql(FHAFIN));
                     if (Origen == "Todos") {
                         origen = " ";
                     } else {
@@ -922,7 +945,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     SQL.AppendLine("set @ID =0");
                     SQL.AppendLine("set @RFC =''");
                     SQL.AppendLine("DECLARE #ListaNegra CURSOR FOR ");
-                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and rfc in({1}) {2} {3}", HeaderTableName, ListaRFC, campo, origen));
+                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and rfc in({1}) {2} {3}", HeaderTableName, QuoteRfcList(ListaRFC), campo, origen));
                     SQL.AppendLine("OPEN #ListaNegra  ");
                     SQL.AppendLine("FETCH NEXT FROM #ListaNegra   ");
                     SQL.AppendLine("INTO @RFC");
@@ -1052,7 +1075,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                 };
                 HeaderTableName = maestra.GetHeaderTableName(BookName);
                 if (!string.IsNullOrEmpty(HeaderTableName)) {
-                    string sql = string.Format("select isnull({0}.NUM_DOC,0) as ID, ln.RFC,ln.Nombre as RazonSocial, ln.Tipo,ln.InfoSATpresunto,ln.InfoDOFpresunto, ln.InfoDesvirtuaron, ln.InfoDefinitivo, ln.FhaSATpresunto as FechaSATPresunto, ln.FhaDOFpresunto as FechaDOFPresunto,ln.FhaSATdesvirtuaron as FechaSATDesvirtuaron,ln.FhaDOFdesvirtuaron as FechaDOFDesvirtuaron, ln.FhaSATdefinitivos as FechaSATDefinitivo, ln.FhaDOFdefinitivos as FechaDOFDefinitivo, '' as EstatusInvestigacion, 'Clientes' as Origen, isnull(ln.Descargado, 0) as IsArticulo69 from ln69b as ln left join {0} on {0}.rfc = ln.rfc WHERE {0}.NUM_DOC > 0 AND ln.RFC in ({1});", HeaderTableName,RFCs);
+                    string sql = string.Format("select isnull({0}.NUM_DOC,0) as ID, ln.RFC,ln.Nombre as RazonSocial, ln.Tipo,ln.InfoSATpresunto,ln.InfoDOFpresunto, ln.InfoDesvirtuaron, ln.InfoDefinitivo, ln.FhaSATpresunto as FechaSATPresunto, ln.FhaDOFpresunto as FechaDOFPresunto,ln.FhaSATdesvirtuaron as FechaSATDesvirtuaron,ln.FhaDOFdesvirtuaron as FechaDOFDesvirtuaron, ln.FhaSATdefinitivos as FechaSATDefinitivo, ln.FhaDOFdefinitivos as FechaDOFDefinitivo, '' as EstatusInvestigacion, 'Clientes' as Origen, isnull(ln.Descargado, 0) as IsArticulo69 from ln69b as ln left join {0} on {0}.rfc = ln.rfc AND {0}.NUM_DOC > 0 WHERE ln.RFC in ({1});", HeaderTableName,QuoteRfcList(RFCs));
                     DataTable dt = SqlHelper.ExecuteDatatable(sql, ConnectionString);
                     if (dt != null && dt.Rows.Count > 0)
                         return dt;
@@ -1075,7 +1098,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
 
                 if (Dt != null && !string.IsNullOrEmpty(Dt.ToString()) ) {
                     DateTime date = Convert.ToDateTime(Dt);
-                    int days = (DateTime.Today - date).Days;
+                    int days = (DateTime.Today - date.Date).Days;
                     if(days == 0)
                         return true;
                     return false; 
