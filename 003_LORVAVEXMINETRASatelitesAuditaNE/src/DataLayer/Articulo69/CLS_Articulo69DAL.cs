@@ -239,7 +239,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
 
 
         /// <summary>
-        /// Like GetRelatedInvoices, but it takes the RFCs from the whole RFCArticulo69 table.
+        /// Like GetRelatedInvoices, but it takes the RFCs from the whole table of the selected book.
         /// CurrentArticle 0 selects the 69 book and any other value selects 69-B. Invoices are
         /// merged by UUID, so a UUID found in both stores is taken from gMaestraSAT.
         /// </summary>
@@ -261,8 +261,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
 
                 SQLSATCallBack.AppendLine(@"");
                 SQLSATCallBack.AppendLine(@"--Paso 1.Poner en tablas temporales a todos los rfcs encotrados en el artículo 69");
-                SQLSATCallBack.AppendLine(@"select rfc into #rfcsproveedores from RFCArticulo69 where num_doc>0 and Origen = 'Proveedores'");
-                SQLSATCallBack.AppendLine(@"select rfc into #rfcsclientes from RFCArticulo69 where num_doc>0 and Origen = 'Clientes'");
+                SQLSATCallBack.AppendLine(@"select rfc into #rfcsproveedores from " + BookNamePr + " where num_doc>0 and Origen = 'Proveedores'");
+                SQLSATCallBack.AppendLine(@"select rfc into #rfcsclientes from " + BookNamePr + " where num_doc>0 and Origen = 'Clientes'");
 
                 SQLSATCallBack.AppendLine(@"--Paso 2.Poner en una tabla temporal los num_docs de las facturas de auditanet relacionadas a los rfcs encontrados");
                 SQLSATCallBack.AppendLine(@"select r.RFC, GMS.NUM_DOC into #fact_auditanet from #rfcsproveedores r inner join gMaestraSAT GMS on r.RFC = GMS.RFCEmisorSAT where GMS.NUM_DOC>0 and GMS.OrigenSAT='Proveedores'");
@@ -715,12 +715,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (!String.IsNullOrEmpty(this.HeaderTableName))
                 {
                     objSQL.AppendLine("create table #DocDi (RFC Nvarchar(30),Adjunto BIT)");
-                    objSQL.AppendLine("insert into #DocDi select RFC,CAST (1 as bit) from dbENC283 where NUM_DOC >0 and TipoArticulo =0");
+                    objSQL.AppendLine(String.Format("insert into #DocDi select RFC,CAST (1 as bit) from {0} where NUM_DOC >0 and TipoArticulo =0", HeaderTableNameDigitalizador));
                     objSQL.AppendLine("create table #Articulo69 (ID int,RFC nvarchar(30),RazonSocial nvarchar(2000),Tipo nvarchar(50),IsArticulo69 bit,EstatusInvestigacion nvarchar(150),[Message] nvarchar(max),Persona nvarchar(1000),FechaInicial nvarchar(100),FechaPublicacion nvarchar(100),Origen nvarchar(50),Marcar Bit, Adjuntos BIT)");
                     objSQL.AppendLine("insert into #Articulo69 ");
                     objSQL.AppendLine("select A69.num_doc,A69.rfc,A69.RazonSocial,A69.Tipo,A69.IsArticulo69,");
                     objSQL.AppendLine("A69.EstatusInvestigacion,A69.[Message],A69.Persona,A69.FechaInicial,A69.FechaPublicacion,A69.Origen,0,Dc.Adjunto");
-                    objSQL.AppendLine("from RFCArticulo69 A69");
+                    objSQL.AppendLine(String.Format("from {0} A69", HeaderTableName));
                     objSQL.AppendLine("left outer join  #DocDi Dc on A69.RFC collate SQL_Latin1_General_CP1_CI_AS =Dc.RFC ");
                     objSQL.AppendLine("where num_doc > 0");
                     objSQL.AppendLine("order by A69.FHA_ALTA desc");
@@ -1581,10 +1581,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                         dr_Tot["Articulo"] = "69B";
                         dr_Tot["Total"] = TotalDatabLN;
                         dr_Tot["TotalIndividual"] = TotalDatabLN_TMP;
-                        // Compares the status count with dt.Rows.Count, and dt is still empty in
-                        // this branch, so Dif_Descargados ends up as the absolute value of Total.
-                        // For example, Total 120 gives 120.
-                        dr_Tot["Dif_Descargados"] = (TotalDatabLN - dt.Rows.Count) < 0 ? (TotalDatabLN - dt.Rows.Count) * -1 : TotalDatabLN - dt.Rows.Count;
+                        // Dif_Descargados is the absolute difference between Total and
+                        // TotalIndividual. For example, 120 and 118 give 2.
+                        dr_Tot["Dif_Descargados"] = (TotalDatabLN - TotalDatabLN_TMP) < 0 ? (TotalDatabLN - TotalDatabLN_TMP) * -1 : TotalDatabLN - TotalDatabLN_TMP;
                         dr_Tot["ColumnasBD"] = ListCol[0];
                         dr_Tot["ColumnasDoc"] = ListCol[1];
                         dr_Tot["Dif_Columnas"] = ListCol[2];
@@ -1855,20 +1854,23 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 outputFile.WriteLine(Result);
             }
 
-            StreamReader reader = new StreamReader(Archivo);
-            String linea;
-            Boolean Bandera = false;
-            while (Bandera == false)
+            using (StreamReader reader = new StreamReader(Archivo))
             {
-                linea = reader.ReadLine();
-                if (linea.Contains("<td class=\"auto-style2\" ") && linea.Contains("Información actualizada"))
+                String linea;
+                Boolean Bandera = false;
+                while (Bandera == false)
                 {
-                    Bandera = true;
-                    string[] Line = linea.Split(new string[] { ">" }, StringSplitOptions.RemoveEmptyEntries);
-                    FechaDeActualizacion = Line[1].ToString().Replace("Información actualizada al ", "").Replace(".", "").Replace("</td", "");
+                    linea = reader.ReadLine();
+                    if (linea == null) break;
+                    if (linea.Contains("<td class=\"auto-style2\" ") && linea.Contains("Información actualizada"))
+                    {
+                        Bandera = true;
+                        string[] Line = linea.Split(new string[] { ">" }, StringSplitOptions.RemoveEmptyEntries);
+                        FechaDeActualizacion = Line[1].ToString().Replace("Información actualizada al ", "").Replace(".", "").Replace("</td", "");
+                    }
                 }
+                reader.Close();
             }
-            reader.Close();
             if (File.Exists(Archivo))
             {
                 File.Delete(Archivo);
@@ -1917,6 +1919,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     }
                 }
             }
+            Reader.Close();
             TotalColumnasBD = this.TotalColumnasBD(BookNameP);
             Dif_Columnas = ((TotalColumnas_Doc - TotalColumnasBD) < 0 ? (TotalColumnas_Doc - TotalColumnasBD) * -1 : TotalColumnas_Doc - TotalColumnasBD);
             ListColumns.Add(TotalColumnasBD.ToString());
@@ -1924,15 +1927,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
             ListColumns.Add(Dif_Columnas.ToString());
             if (Dif_Columnas != 0)
             {
-                // Lists the header names from index TotalColumnasBD up to TotalColumnas_Doc. This
-                // only works when the document has more columns than the database. When it has
-                // fewer, the loop does nothing and the Substring call below throws on an empty
-                // string.
-                for (int i = TotalColumnasBD; i <= TotalColumnas_Doc; i++)
+                // Lists the header names from index TotalColumnasBD up to TotalColumnas_Doc, within
+                // the header. When the document has fewer columns than the database, nothing is
+                // listed.
+                for (int i = TotalColumnasBD; i <= TotalColumnas_Doc && i < Columns.Length; i++)
                 {
                     ColDif = ColDif + RemoveSpecialCharacters(Columns[i].ToString()) + ";";
                 }
-                ColDif = ColDif.Substring(0, ColDif.Length - 1);
+                if (ColDif.Length > 0) ColDif = ColDif.Substring(0, ColDif.Length - 1);
             }
             ListColumns.Add(ColDif);
             return ListColumns;
