@@ -385,7 +385,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                                   "from SATProcess SATp left outer join SATProcessCFDI SATpcfdi on SATp.ProcessId = SATpcfdi.SessionId " +
                                                                   "left outer join gMaestraSAT gmS on SATpcfdi.UUID = gmS.UUIDSAT " +
                                                                   "Where SATp.ProcessId = {0}" +
-                                                                  "-- And (Format(gmS.FechaTimbradoSAT,'yyyy-MM-dd') Between Format(SATp.InitialDate,'yyyy-MM-dd') And Format(SATp.FinalDate,'yyyy-MM-dd') Or gmS.FechaTimbradoSAT is Null) " +
+                                                                  "-- And (Format(gmS.FechaTimbradoSAT,'yyyy-MM-dd') Between Format(SATp.InitialDate,'yyyy-MM-dd') And Format(SATp.FinalDate,'yyyy-MM-dd') Or gmS.FechaTimbradoSAT is Null) \n" +
                                                                   "Order by FinalDate;",
                                     SessionId);
                     // A 900-second timeout is used because session joins can be large.
