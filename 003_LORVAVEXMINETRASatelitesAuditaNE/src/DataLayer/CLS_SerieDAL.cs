@@ -75,20 +75,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                          Info = new CLS_SerieInfo();
                         
                          // DataRow indexers return DBNull.Value rather than null for empty
-                         // columns, so these defaults never apply, and Convert on a DBNull numeric
-                         // or boolean column throws.
-                         Info.Id = drSeries["num_doc"] == null ? 0 : Convert.ToInt32(drSeries["num_doc"]);
-                         Info.RFC = drSeries["rfc"] == null ? "" : drSeries["rfc"].ToString();
-                         Info.OperationType = drSeries["operationtype"] == null ? 1 : Convert.ToInt32(drSeries["operationtype"]);
-                         Info.Serie = drSeries["series"] == null ? "" : drSeries["series"].ToString().Trim();
-                         Info.Active = drSeries["active"] == null ? false : Convert.ToBoolean(drSeries["active"]);
-                         Info.NextFolio = drSeries["nextFolio"] == null ? 1 : Convert.ToInt64(drSeries["nextFolio"]);
-                         Info.BookId = drSeries["BookId"] == null ? 0 : Convert.ToInt32(drSeries["BookId"]);
-                         Info.IsRetencion = drSeries["IsRetencion"] == null ? false : Convert.ToBoolean(drSeries["IsRetencion"]);
-                         Info.TimbraFactura = drSeries["TimbraFactura"] == null ? "" : drSeries["TimbraFactura"].ToString();
+                         // columns, so empty columns are detected as DBNull and get these defaults.
+                         Info.Id = drSeries["num_doc"] is DBNull ? 0 : Convert.ToInt32(drSeries["num_doc"]);
+                         Info.RFC = drSeries["rfc"] is DBNull ? "" : drSeries["rfc"].ToString();
+                         Info.OperationType = drSeries["operationtype"] is DBNull ? 1 : Convert.ToInt32(drSeries["operationtype"]);
+                         Info.Serie = drSeries["series"] is DBNull ? "" : drSeries["series"].ToString().Trim();
+                         Info.Active = drSeries["active"] is DBNull ? false : Convert.ToBoolean(drSeries["active"]);
+                         Info.NextFolio = drSeries["nextFolio"] is DBNull ? 1 : Convert.ToInt64(drSeries["nextFolio"]);
+                         Info.BookId = drSeries["BookId"] is DBNull ? 0 : Convert.ToInt32(drSeries["BookId"]);
+                         Info.IsRetencion = drSeries["IsRetencion"] is DBNull ? false : Convert.ToBoolean(drSeries["IsRetencion"]);
+                         Info.TimbraFactura = drSeries["TimbraFactura"] is DBNull ? "" : drSeries["TimbraFactura"].ToString();
                          // OmitirFactura defaults to true, unlike the other flags, which default
                          // to false.
-                         Info.OmitirFactura = drSeries["OmitirFactura"] == null ? true : Convert.ToBoolean(drSeries["OmitirFactura"]);
+                         Info.OmitirFactura = drSeries["OmitirFactura"] is DBNull ? true : Convert.ToBoolean(drSeries["OmitirFactura"]);
                         
                          Result.Add(Info);
                     }
