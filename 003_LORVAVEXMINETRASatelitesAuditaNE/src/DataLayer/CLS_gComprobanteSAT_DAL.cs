@@ -121,8 +121,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     SqlHelper.ExecuteNonQuery(sqlCmd, ConnectionString, 99);
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                throw new Exception(string.Format("AltergComprobanteENC: {0}", ex.Message));
             }
         }
 
