@@ -492,10 +492,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             // folio counter increments.
             sql.AppendLine("commit tran");
             sql.AppendLine("end try");
-            // The catch block only rolls back and does not rethrow. The select below runs after
-            // both commit and rollback.
+            // The catch block rolls back and raises the error again, so the caller sees the
+            // failure.
             sql.AppendLine("begin catch");
             sql.AppendLine("rollback tran");
+            sql.AppendLine("declare @ErrMsg nvarchar(4000);");
+            sql.AppendLine("select @ErrMsg = ERROR_MESSAGE();");
+            sql.AppendLine("raiserror(@ErrMsg, 16, 1);");
             sql.AppendLine("end catch");
             // The returned value is the gMaestraSat num_doc: the existing one when updating, or
             // the folio just taken when inserting.
