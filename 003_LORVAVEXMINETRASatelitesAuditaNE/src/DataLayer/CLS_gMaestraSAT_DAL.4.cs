@@ -219,10 +219,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 // A goods item without them gets just its own row.
                                 if (Mercancia.DescripcionesEspecificas.Count > 0)
                                 {
-                                    sNewIdAssignmentCompComercioExteriorMerc.AppendLine(string.Format("select @BookId_MercanciaDescEspecifica = cve_bloq, @IdMercanciaDescEspecifica = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A';",
-                                                                                                            "MercanciaDescripcionEspecificaSAT"));
                                     foreach (CLS_DescipcionEspecificaSATInfo DescEspecifica in Mercancia.DescripcionesEspecificas)
                                     {
+                                        sNewIdAssignmentCompComercioExteriorMerc.AppendLine(string.Format("select @BookId_MercanciaDescEspecifica = cve_bloq, @IdMercanciaDescEspecifica = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A';",
+                                                                                                                "MercanciaDescripcionEspecificaSAT"));
 
                                         sNewIdAssignmentCompComercioExteriorMerc.Append(string.Format("Insert into {0}(CVE_BLOQ,  NUM_DOC, FHA_ALTA, USUARIO, CONT_ENC,", MercanciaDescEspecificaTableName));
                                         sNewIdAssignmentCompComercioExteriorMerc.AppendLine(string.Format("{0},{1},{2},{3},{4}) ",
