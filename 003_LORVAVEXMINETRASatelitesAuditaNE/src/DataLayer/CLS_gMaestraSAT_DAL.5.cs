@@ -312,6 +312,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     {
                         // This loop, including the nested Retenciones and Traslados, runs inside
                         // the try block, unlike the document loop.
+                        if (pago.Impuestos != null)
                         foreach (var impuesto in pago.Impuestos)
                         {
                             DataRow drtPagosImp = dtPagosImpuestos.NewRow();
@@ -335,6 +336,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             // children store 3.
                             idpagoimp = idpagoimp + 1;
 
+                            if (impuesto.Retenciones != null)
                             foreach (var retenciones in impuesto.Retenciones)
                             {
                                 DataRow drtPagosImpret = dtPagosRetenciones.NewRow();
@@ -357,6 +359,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 idpagoimpret = idpagoimpret + 1;
                             }
 
+                            if (impuesto.Traslados != null)
                             foreach (var traslados in impuesto.Traslados)
                             {
                                 DataRow drtPagosImptras = dtPagosTraslados.NewRow();
@@ -384,7 +387,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     }
                     catch (Exception)
                     {
-
+                        throw;
                     }
                 }
             }
