@@ -120,7 +120,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     DataTable Result = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(sbSql.ToString(), this.ConnectionString, 0);
                     sbSql.Clear();
 
-                    UpdateProcessCFDI(true, PROCNASA.Funciones.StringLimit("OK", 100, ""), dr["UUID"].ToString());
+                    string errorMessage = (Result != null && Result.Rows.Count > 0) ? Result.Rows[0]["ErrorMessage"].ToString() : string.Empty;
+                    if (errorMessage.Length > 0)
+                        UpdateProcessCFDI(false, PROCNASA.Funciones.StringLimit(PROCNASA.Funciones.sqlEscape(errorMessage), 100, ""), dr["UUID"].ToString());
+                    else
+                        UpdateProcessCFDI(true, PROCNASA.Funciones.StringLimit("OK", 100, ""), dr["UUID"].ToString());
                 }
                 catch (Exception ex)
                 {
@@ -177,7 +181,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         public int GetFolio(string BookName, int numdoc)
         {
             string sql = "";
-            sql = "begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq where des_bloq = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(BookName) + "' and estatus = 'A' \r\n                   update dbconf_bloq set fol_act = (fol_act + " + numdoc.ToString() + ") where des_bloq = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(BookName) + "' and estatus = 'A' select @fol commit tran";
+            sql = "begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq WITH (UPDLOCK, HOLDLOCK) where des_bloq = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(BookName) + "' and estatus = 'A' \r\n                   update dbconf_bloq set fol_act = (fol_act + " + numdoc.ToString() + ") where des_bloq = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(BookName) + "' and estatus = 'A' select @fol commit tran";
             return (int)LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar(sql, this.ConnectionString, 999);
         }
 
@@ -287,6 +291,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             }
             catch (Exception ex)
             {
+                throw;
             }
         }
 
