@@ -306,7 +306,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     {
                         dataObject.RazonSocialProveedor = Row["RazonSocialProveedor"].ToString();
                     }
-                    if (Row["FechaPago"] != null)
+                    if (Row["FechaPago"] != DBNull.Value)
                     {                        
                         // Dates and numbers are parsed from their string form using the current
                         // culture, so the stored text must match that culture's format.
@@ -320,15 +320,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     {
                         dataObject.Moneda = Row["Moneda"].ToString();
                     }
-                    if (Row["TipoCambio"] != null)
+                    if (Row["TipoCambio"] != DBNull.Value)
                     {
                         dataObject.TipoCambio = Convert.ToDouble(Row["TipoCambio"].ToString());
                     }
-                    if (Row["MontoPago"] != null)
+                    if (Row["MontoPago"] != DBNull.Value)
                     {
                         dataObject.MontoPago = Convert.ToDouble(Row["MontoPago"].ToString());
                     }
-                    if (Row["FechaRegistro"] != null)
+                    if (Row["FechaRegistro"] != DBNull.Value)
                     {
                         dataObject.FechaRegistro = Convert.ToDateTime(Row["FechaRegistro"].ToString());
                     }
@@ -344,7 +344,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     {
                         dataObject.UUIDFactura = Row["UUIDFactura"].ToString();
                     }
-                    if (Row["FechaFacturacion"] != null)
+                    if (Row["FechaFacturacion"] != DBNull.Value)
                     {
                         dataObject.FechaFacturacion = Convert.ToDateTime(Row["FechaFacturacion"].ToString());
                     }
@@ -352,7 +352,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     {
                         dataObject.MonedaDR = Row["MonedaDR"].ToString();
                     }
-                    if (Row["TipoCambioDR"] != null)
+                    if (Row["TipoCambioDR"] != DBNull.Value)
                     {
                         dataObject.TipoCambioDR = Convert.ToDouble(Row["TipoCambioDR"].ToString());
                     }
@@ -360,15 +360,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     {
                         dataObject.Parcialidad = Row["Parcialidad"].ToString();
                     }
-                    if (Row["ImporteFactura"] != null)
+                    if (Row["ImporteFactura"] != DBNull.Value)
                     {
                         dataObject.ImporteFactura = Convert.ToDouble(Row["ImporteFactura"].ToString());
                     }
-                    if (Row["ImportePagado"] != null)
+                    if (Row["ImportePagado"] != DBNull.Value)
                     {
                         dataObject.ImportePagado = Convert.ToDouble(Row["ImportePagado"].ToString());
                     }
-                    if (Row["SaldoFactura"] != null)
+                    if (Row["SaldoFactura"] != DBNull.Value)
                     {
                         dataObject.SaldoFactura = Convert.ToDouble(Row["SaldoFactura"].ToString());
                     }
@@ -438,7 +438,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     DateTime fechaInicial = Convert.ToDateTime(inicio);
                     DateTime fechaFinal = Convert.ToDateTime(final);
                     //Agregamos fechas para obtener todo el dia de los documentos
-                    param.Add("@fechaInicial", fechaInicial.ToString("yyyy-MM-dd 00:00:01"));
+                    param.Add("@fechaInicial", fechaInicial.ToString("yyyy-MM-dd 00:00:00"));
                     param.Add("@fechaFinal", fechaFinal.ToString("yyyy-MM-dd 23:59:59"));
                 }
                 else
