@@ -132,6 +132,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
         {
             LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATProcess.CLS_SATProcess_Info prc = GetEntiyObject(id);
 
+            if (prc == null)
+                return false;
+
             if (prc.SaveInvoice && prc.RetryImport > 0)
                 return true;
             else if (prc.SaveReceived && prc.RetryImportReceived > 0)
@@ -164,7 +167,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                     s.WriteToServer(dt);
                     s.Close();
                 }
-                catch (Exception) { }
+                catch (Exception) { throw; }
             }
             
         }
@@ -181,7 +184,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                     s.WriteToServer(dt);
                     s.Close();
                 }
-                catch (SqlException) { }
+                catch (SqlException) { throw; }
             }
 
         }
@@ -743,8 +746,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 MaestraInfo.Serie = MaestraInfo.Serie != null ? MaestraInfo.Serie : string.Empty;
                 MaestraInfo.Folio = MaestraInfo.Folio != null ? MaestraInfo.Folio : string.Empty;
                 MaestraInfo.Informacion = MaestraInfo.Informacion != null ? MaestraInfo.Informacion : string.Empty;
-                // An empty AcuseCancelado is normalized here too, because its Replace call below
-                // would throw on null.
+                // An empty AcuseCancelado is normalized here too, so a null value is never passed
+                // below.
                 MaestraInfo.AcuseCancelado = (!string.IsNullOrEmpty(MaestraInfo.AcuseCancelado)) ? MaestraInfo.AcuseCancelado : string.Empty;
 
                 MaestraInfo.ClaveNomina = MaestraInfo.ClaveNomina != null ? MaestraInfo.ClaveNomina : string.Empty;
@@ -794,18 +797,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 gMaestra["AgrupacionIdSAT"]     = MaestraInfo.AgrupacionId;
 
                 gMaestra["RFCEmisorSAT"]            = Funciones.StringLimit(Funciones.sqlEscape(MaestraInfo.RFCEmisor), 300, string.Empty);
-                // The names are quote-doubled here as well as passed through sqlEscape, so these
-                // two columns, XmlSAT and AcuseCanceladoSAT, are stored in a different form from
-                // the other fields.
+                // The names, XmlSAT and AcuseCanceladoSAT are stored as given, because bulk copy
+                // writes values as they are and does not undo doubled quotes.
                 gMaestra["RazonSocialEmisorSAT"]    = Funciones.StringLimit(
-                    Funciones.sqlEscape(
-                        MaestraInfo.RazonSocialEmisor.Replace("'", "''"))
+                        MaestraInfo.RazonSocialEmisor
                         , 500, 
                     string.Empty);
                 gMaestra["RFCReceptorSAT"]          = Funciones.StringLimit(Funciones.sqlEscape(MaestraInfo.RFCReceptor), 300, string.Empty);
                 gMaestra["RazonSocialReceptorSAT"]  = Funciones.StringLimit(
-                    Funciones.sqlEscape(
-                        MaestraInfo.RazonSocialReceptor.Replace("'", "''"))
+                        MaestraInfo.RazonSocialReceptor
                         , 500, 
                     string.Empty);
 
@@ -837,12 +837,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 gMaestra["InformacionSAT"]              = Funciones.sqlEscape(MaestraInfo.Informacion);
                 gMaestra["IsValidSAT"]                  = MaestraInfo.IsValid               == true ? "1" : "0";
 
-                gMaestra["XmlSAT"]                      = Funciones.sqlEscape(MaestraInfo.XML.Replace("'","''"));
+                gMaestra["XmlSAT"]                      = MaestraInfo.XML;
 
                 gMaestra["IdPDFSAT"]                    = MaestraInfo.IdPDF;
 
                 gMaestra["CanceladoContabilizadoSAT"]   = MaestraInfo.CanceladoContabilizado  == true ? "1" : "0";
-                gMaestra["AcuseCanceladoSAT"]           = Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'","''"));
+                gMaestra["AcuseCanceladoSAT"]           = MaestraInfo.AcuseCancelado;
 
                 gMaestra["VersionSAT"]                  = MaestraInfo.VersionCFDI;
                 gMaestra["FormaDePagoSAT"]              = MaestraInfo.FormaDePago;
@@ -1495,9 +1495,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 foreach (DataRow row in this.BooksList.Find(x => x.BookName == "MercanciaDescripcionEspecificaSAT").DataContent.Rows)
                 {
                     row["NUM_DOC"] = this.IdMercanciaDescripcionEspecificaSAT + Convert.ToInt32(row["NUM_DOC"].ToString());
-                    // Uses the foreign-trade folio, but these rows were linked to the goods
+                    // Uses the goods folio, because these rows were linked to the goods
                     // counter.
-                    row["OperacionIdSAT"] = this.IdComercioExteriorSAT + Convert.ToInt32(row["OperacionIdSAT"].ToString());
+                    row["OperacionIdSAT"] = this.IdComercioExteriorMercanciaSAT + Convert.ToInt32(row["OperacionIdSAT"].ToString());
                 }
 
                 #endregion - Normalización de números finales/iniciales a insertar en tablas temporales -
