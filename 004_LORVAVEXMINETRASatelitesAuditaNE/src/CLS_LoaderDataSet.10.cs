@@ -101,7 +101,7 @@ public partial class CLS_LoaderDataSet
                             case "riesgopuesto":
                                 Nomina.RiesgoPuesto = XmlAttribute.Value;
                                 break;
-                            case "salariobasecotapoor":
+                            case "salariobasecotapor":
                                 Nomina.SalarioBaseCotApoor = Convert.ToDecimal(XmlAttribute.Value);
                                 break;
                             case "salariodiariointegrado":
@@ -466,10 +466,9 @@ public partial class CLS_LoaderDataSet
                             #region JUBILACIONES - PENSIONES - RETIRO
 
                             // This block sits inside the loop over single earnings but reads the
-                            // pension data of the whole earnings group. As a result, one "J" row
-                            // is added per earning: three earnings give three identical J rows for
-                            // the same payroll entry.
-                            if (Nomina.Percepciones.JubilacionPensionRetiro != null)
+                            // pension data of the whole earnings group, so the "J" row is added
+                            // only while handling the first earning, once per payroll entry.
+                            if (Nomina.Percepciones.JubilacionPensionRetiro != null && ReferenceEquals(Percepciones, Nomina.Percepciones.Percepciones.First()))
                             {
                                 drNomina = dtNomina.NewRow();
                                 drNomina = FillRowInfoNomina12(Comprobante, Nomina, dtNomina.NewRow(), UUID);
@@ -488,9 +487,9 @@ public partial class CLS_LoaderDataSet
 
                             #region SEPARACION_INDEMNIZACION
 
-                            // Like the pension block, this adds one identical "S" row per earning
-                            // in the group, not one per payroll entry.
-                            if (Nomina.Percepciones.SeparacionIndemnizacion != null)
+                            // Like the pension block, this adds one "S" row per payroll entry,
+                            // while handling the first earning in the group.
+                            if (Nomina.Percepciones.SeparacionIndemnizacion != null && ReferenceEquals(Percepciones, Nomina.Percepciones.Percepciones.First()))
                             {
                                 drNomina = dtNomina.NewRow();
                                 drNomina = FillRowInfoNomina12(Comprobante, Nomina, dtNomina.NewRow(), UUID);
