@@ -235,10 +235,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                     // exactly, for example "315.04" stays 315.04 with no binary
                                     // rounding.
                                     case "salariobasecotapor":
-                                        Receptor.SalarioBaseCotApor = Convert.ToDecimal(attribute.Value);
+                                        Receptor.SalarioBaseCotApor = Convert.ToDecimal(attribute.Value, System.Globalization.CultureInfo.InvariantCulture);
                                         break;
                                     case "salariodiariointegrado":
-                                        Receptor.SalarioDiarioIntegrado = Convert.ToDecimal(attribute.Value);
+                                        Receptor.SalarioDiarioIntegrado = Convert.ToDecimal(attribute.Value, System.Globalization.CultureInfo.InvariantCulture);
                                         break;
                                     case "claveentfed":
                                         Receptor.ClaveEntFed = attribute.Value;
