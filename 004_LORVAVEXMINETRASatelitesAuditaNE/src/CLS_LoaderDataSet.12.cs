@@ -62,6 +62,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     // and TableCount 2 turn "X_abcd" into "X_abcd2".
                     if (TableCount > 0)
                         ClaveNomina = ClaveNomina.Replace(data.Tables["gMaestra"].Rows[maxGmaestraRows - 1]["UUID"].ToString().Replace("-", ""), string.Format("{0}{1}", data.Tables["gMaestra"].Rows[maxGmaestraRows - 1]["UUID"].ToString().Replace("-", ""), TableCount.ToString()));
+                    TableCount++;
 
                     // The "H" specifier gives an unpadded 24-hour hour, so 7:04 in the morning is
                     // written as "7:04:00" and 19:04 as "19:04:00". Convert.ToDateTime parses with
