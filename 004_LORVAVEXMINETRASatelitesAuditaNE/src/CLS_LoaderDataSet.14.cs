@@ -3,6 +3,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
     using System;
     using System.Collections.Generic;
     using System.Data;
+    using System.Globalization;
     using System.Xml;
     using CFDLib.Entities.Complementos.Nomina12;
     using CFDlibSerializer.Entities.Cfd33;
@@ -42,19 +43,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     if (Ds.Tables["Nomina"].Columns.Contains("TipoNomina"))
                         NominaEnt.TipoNomina = Ds.Tables["Nomina"].Rows[0]["TipoNomina"].ToString();
                     // A DBNull total becomes zero, but a non-null value that is not a valid number
-                    // throws. decimal.Parse uses the current culture, so a value like "1500.50"
-                    // parses differently under a culture whose decimal separator is a comma.
+                    // throws. The totals are parsed with the invariant culture, as the XML writes
+                    // them, so "1500.50" reads the same under any culture.
                     if (Ds.Tables["Nomina"].Columns.Contains("TotalPercepciones"))
                         NominaEnt.TotalPercepciones = Ds.Tables["Nomina"].Rows[0]["TotalPercepciones"] != DBNull.Value
-                            ? decimal.Parse(Ds.Tables["Nomina"].Rows[0]["TotalPercepciones"].ToString())
+                            ? decimal.Parse(Ds.Tables["Nomina"].Rows[0]["TotalPercepciones"].ToString(), CultureInfo.InvariantCulture)
                             : decimal.Zero;
                     if (Ds.Tables["Nomina"].Columns.Contains("TotalDeducciones"))
                         NominaEnt.TotalDeducciones = Ds.Tables["Nomina"].Rows[0]["TotalDeducciones"] != DBNull.Value
-                            ? decimal.Parse(Ds.Tables["Nomina"].Rows[0]["TotalDeducciones"].ToString())
+                            ? decimal.Parse(Ds.Tables["Nomina"].Rows[0]["TotalDeducciones"].ToString(), CultureInfo.InvariantCulture)
                             : decimal.Zero;
                     if (Ds.Tables["Nomina"].Columns.Contains("TotalOtrosPagos"))
                         NominaEnt.TotalOtrosPagos = Ds.Tables["Nomina"].Rows[0]["TotalOtrosPagos"] != DBNull.Value
-                            ? decimal.Parse(Ds.Tables["Nomina"].Rows[0]["TotalOtrosPagos"].ToString())
+                            ? decimal.Parse(Ds.Tables["Nomina"].Rows[0]["TotalOtrosPagos"].ToString(), CultureInfo.InvariantCulture)
                             : decimal.Zero;
                     // Unlike the totals above, NumDiasPagados has no DBNull check: a null cell
                     // yields an empty string and decimal.Parse throws.
@@ -156,15 +157,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                 otroPagoEntity.Concepto = row["Concepto"].ToString();
                             if (Ds.Tables["OtroPago"].Columns.Contains("Importe"))
                                 otroPagoEntity.Importe = decimal.Parse(row["Importe"].ToString());
-                            // The whole "SubsidioAlEmpleo" table is scanned for each other-payment
-                            // row, and each subsidy row overwrites the previous one. Every other
-                            // payment therefore ends up with a subsidy built from the last subsidy
-                            // row, whether or not it belonged to that payment.
+                            // Only the "SubsidioAlEmpleo" rows nested under this other-payment
+                            // row are scanned, and each subsidy row overwrites the previous one.
                             if (Ds.Tables.Contains("SubsidioAlEmpleo"))
                             {
                                 // This table is indexed without a row-count check. If it exists
                                 // with zero rows, the loop does nothing and no subsidy is set.
-                                foreach (DataRow subsidioRow in Ds.Tables["SubsidioAlEmpleo"].Rows)
+                                foreach (DataRow subsidioRow in GetChildRows(row, "SubsidioAlEmpleo"))
                                 {
                                     SubsidioAlEmpleoEntity subsidioAlEmpleo = new SubsidioAlEmpleoEntity();
                                     if (Ds.Tables["SubsidioAlEmpleo"].Columns.Contains("SubsidioCausado"))
@@ -174,13 +173,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                 }
                             }
 
-                            // Balance compensation follows the same pattern: the last row of
-                            // "CompensacionSaldosAFavor" is assigned to every other-payment
-                            // entity. The year is parsed with int.Parse, so a decimal or empty
-                            // value throws.
+                            // Balance compensation follows the same pattern: the last
+                            // "CompensacionSaldosAFavor" row nested under this other payment is
+                            // assigned to it. The year is parsed with int.Parse, so a decimal or
+                            // empty value throws.
                             if (Ds.Tables.Contains("CompensacionSaldosAFavor"))
                             {
-                                foreach (DataRow compensacionRow in Ds.Tables["CompensacionSaldosAFavor"].Rows)
+                                foreach (DataRow compensacionRow in GetChildRows(row, "CompensacionSaldosAFavor"))
                                 {
                                     CompensacionSaldosAFavorEntity compensacionSaldosAFavor = new CompensacionSaldosAFavorEntity();
                                     if (Ds.Tables["CompensacionSaldosAFavor"].Columns.Contains("SaldoAFavor"))
@@ -573,6 +572,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             {
                 throw new Exception(ex.Message + "\n" + ex.StackTrace);
             }
+        }
+
+        private static DataRow[] GetChildRows(DataRow parent, string childTableName)
+        {
+            foreach (DataRelation relation in parent.Table.ChildRelations)
+                if (relation.ChildTable.TableName == childTableName)
+                    return parent.GetChildRows(relation);
+            return parent.Table.DataSet.Tables[childTableName].Select();
         }
     }
 }
