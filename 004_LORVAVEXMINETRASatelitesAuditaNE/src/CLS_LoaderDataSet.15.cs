@@ -174,13 +174,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             if (Ds.Tables["OtroPago"].Columns.Contains("Importe"))
                                 OtrosPago.Importe = decimal.Parse(dr["Importe"].ToString());
 
-                            // Every row of SubsidioAlEmpleo is applied to every other payment, and
-                            // each row overwrites the previous one. Each payment therefore ends up
-                            // with the last row's subsidy, no matter which payment that row came
-                            // from.
+                            // Only the SubsidioAlEmpleo rows nested under this other payment are
+                            // applied. When the table has no relation to OtroPago, every row is
+                            // applied and each row overwrites the previous one.
                             if (Ds.Tables.Contains("SubsidioAlEmpleo"))
                             {
-                                foreach (DataRow drSubsidio in Ds.Tables["SubsidioAlEmpleo"].Rows)
+                                foreach (DataRow drSubsidio in FilasHijas(dr, Ds.Tables["SubsidioAlEmpleo"]))
                                 {
                                     SubsidioAlEmpleoEntity Subsidio = new SubsidioAlEmpleoEntity();
                                     if (Ds.Tables["SubsidioAlEmpleo"].Columns.Contains("SubsidioCausado"))
@@ -191,10 +190,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             }
 
                             // This follows the same rule as the subsidy: each other payment
-                            // receives the last CompensacionSaldosAFavor row in the table.
+                            // receives only the CompensacionSaldosAFavor rows nested under it.
                             if (Ds.Tables.Contains("CompensacionSaldosAFavor"))
                             {
-                                foreach (DataRow drCompensacionSaldosAFavor in Ds.Tables["CompensacionSaldosAFavor"].Rows)
+                                foreach (DataRow drCompensacionSaldosAFavor in FilasHijas(dr, Ds.Tables["CompensacionSaldosAFavor"]))
                                 {
                                     CompensacionSaldosAFavorEntity Compensacion = new CompensacionSaldosAFavorEntity();
                                     if (Ds.Tables["CompensacionSaldosAFavor"].Columns.Contains("SaldoAFavor"))
@@ -582,6 +581,20 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         }
 
         
+        /// <summary>
+        /// Returns the rows of the child table nested under the given parent row. Without a
+        /// relation between both tables, all rows of the child table are returned.
+        /// </summary>
+        private DataRow[] FilasHijas(DataRow padre, DataTable hija)
+        {
+            foreach (DataRelation rel in hija.ParentRelations)
+            {
+                if (rel.ParentTable == padre.Table)
+                    return padre.GetChildRows(rel);
+            }
+            return hija.Select();
+        }
+
         /// <summary>
         /// Maps the one-letter receipt type to the lowercase word stored in the tables. This is
         /// case-insensitive, so "n" and "N" behave the same. Payroll ("N") is deliberately stored
