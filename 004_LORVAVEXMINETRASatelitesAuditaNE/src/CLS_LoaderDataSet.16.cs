@@ -53,6 +53,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             }
             catch (Exception ex)
             {
+                throw;
             }
 
 
@@ -128,7 +129,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             }
             catch (Exception ex)
             {
-
+                throw;
             }
 
         }
