@@ -282,6 +282,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         // This counter alone decides between updating the first document and
                         // inserting an extra one. It must advance once per table.
                         cont2++;
+                        cont1++;
                     }
                 }
             }
