@@ -109,7 +109,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 string tipoComprobate = dr["TipoComprobante"].ToString();
                 dr["AgrupacionId"] = GetAgrupacionId(origenxml, tipoComprobate);
                 dr["IsValid"] = true;
-                dr["Descuento"] = DBNull.Value;
                 dr["Estatus"] = "0";
                 dr["Cancelado"] = 0;
 
