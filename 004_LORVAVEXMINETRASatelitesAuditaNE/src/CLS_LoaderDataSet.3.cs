@@ -245,7 +245,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             // here. That sweeps the master row, relations, voucher rows, taxes,
                             // addenda, vouchers, trade and fuel rows for each matching master,
                             // with remove forced on.
-                            RemoveRowTablesBulk(Row, Convert.ToInt32(selectedRowsENC[0]["NUM_DOC"]), LevelOfRemove == 11 ? 9 : LevelOfRemove - 1, true);
+                            RemoveRowTablesBulk(Row, selectedRowsENC != null && selectedRowsENC.Length > 0 ? Convert.ToInt32(selectedRowsENC[0]["NUM_DOC"]) : 0, LevelOfRemove == 11 ? 9 : LevelOfRemove - 1, true);
                         }
                     }
                 }
@@ -354,7 +354,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 XmlNodeList nodeList6208 = Doc.GetElementsByTagName("valesdedespensa:ValesDeDespensa");
 
                 foreach (XmlNode ValesDeDespensaENCList in nodeList6208) {
-                    int CVEENC = data.Tables["ValesDeDespensaENC"].Rows.Count + 1;
+                    int CVEENC = data.Tables["ValesDeDespensaENC"].Rows.Cast<DataRow>().Where(r => r["NUM_DOC"] != DBNull.Value).Select(r => Convert.ToInt32(r["NUM_DOC"])).DefaultIfEmpty(0).Max() + 1;
                     DataRow rowsENC = data.Tables["ValesDeDespensaENC"].NewRow();
                     rowsENC["CVE_BLOQ"] = DBNull.Value;
                     rowsENC["NUM_DOC"] = CVEENC;
@@ -503,7 +503,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     }
                     rowsENC.Table.Rows.Add(rowsENC);
                 }
-            } catch (Exception) { }
+            } catch (Exception ex) { throw new Exception("Load_EstadoDeCuentaCombustible_33_40: " + ex.Message); }
         }
     }
 }
