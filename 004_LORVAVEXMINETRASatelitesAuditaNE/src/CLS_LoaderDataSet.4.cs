@@ -269,9 +269,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 
 										if (aPreNN.HasChildNodes)
 										{
-											foreach (XmlNode aPreNNN in aPreNN.ChildNodes)
+											foreach (XmlNode aPreNNN in ((XmlElement)aPreNN).GetElementsByTagName(prefixNS + "Retencion"))
 											{
-												if (aPreNN.Name != prefixNS + "Retencion")
+												if (aPreNNN.Name != prefixNS + "Retencion")
 													continue;
 
 												// Count is read before the row is added, so the
@@ -321,9 +321,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 										}
 										if (aPreNN.HasChildNodes)
 										{
-											foreach (XmlNode aPreNNN in aPreNN.ChildNodes)
+											foreach (XmlNode aPreNNN in ((XmlElement)aPreNN).GetElementsByTagName(prefixNS + "Traslado"))
 											{
-												if (aPreNN.Name != prefixNS + "Traslado")
+												if (aPreNNN.Name != prefixNS + "Traslado")
 													continue;
 
 												int LocalIDZ2 = data.Tables["ComplementosPagosTraslado"].Rows.Count;
