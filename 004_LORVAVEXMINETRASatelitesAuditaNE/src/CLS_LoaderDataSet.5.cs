@@ -267,7 +267,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     rowComprobante["ClaveProdServ"] = Concepto.ClaveProdServ;
                     rowComprobante["ClaveUnidad"] = Concepto.ClaveUnidad;
                     rowComprobante["ClaveGuidDet"] = ClaveGUID.ToString();
-                    if (Concepto.Impuestos.Traslados != null)
+                    if (Concepto.Impuestos != null && Concepto.Impuestos.Traslados != null)
                     {
                         if (Concepto.Impuestos.Traslados.Count > 0)
                         {
@@ -282,7 +282,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             rowComprobante["TrasladoImporte"] = traslados.Importe;
                         }
                     }
-                    if (Concepto.Impuestos.Retenciones != null)
+                    if (Concepto.Impuestos != null && Concepto.Impuestos.Retenciones != null)
                     {
                         if (Concepto.Impuestos.Retenciones.Count > 0)
                         {
@@ -302,6 +302,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     rowComprobante["DescuentoConcepto"] = Concepto.Descuento;
                     double Iva = 0;
 
+                    if (Concepto.Impuestos != null && Concepto.Impuestos.Traslados != null)
                     foreach (ComprobanteConceptoImpuestosTraslado traslado in Concepto.Impuestos.Traslados)
                     {
                         if (traslado.Impuesto == 002)//002: Si es iva
@@ -314,6 +315,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     else
                         rowComprobante["IvaTraslado"] = Iva;
                     double Ieps = 0;
+                    if (Concepto.Impuestos != null && Concepto.Impuestos.Traslados != null)
                     foreach (ComprobanteConceptoImpuestosTraslado traslado in Concepto.Impuestos.Traslados)
                     {
                         if (traslado.Impuesto == 003)//003: Si es IEPS
@@ -540,9 +542,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     {
                         if (complemento.GetElementsByTagName("implocal:RetencionesLocales").Count > 0)
                         {
-                            // Only the first RetencionesLocales element is read, unlike the
-                            // transfer loader, which reads them all.
-                            var xmlNode = complemento.GetElementsByTagName("implocal:RetencionesLocales").Item(0);
+                            // Every RetencionesLocales element is read, as in the transfer
+                            // loader.
+                            for (int i = 0; i < complemento.GetElementsByTagName("implocal:RetencionesLocales").Count; i++)
+                            {
+                            var xmlNode = complemento.GetElementsByTagName("implocal:RetencionesLocales").Item(i);
                             XmlTextReader xtr = new XmlTextReader(xmlNode.OuterXml, XmlNodeType.Element, null);
                             DataSet ds = new DataSet();
                             ds.ReadXml(xtr);
@@ -589,6 +593,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                 rowTraslado["importe"] = RetencionesLocales.importe;
                                 data.Tables["ImpuestosRetenciones"].Rows.Add(rowTraslado);
 
+                            }
                             }
                         }
                     }
