@@ -158,7 +158,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         {
             try
             {
-                if (Comprobante40.Impuestos != null)
+                if (Comprobante40.Impuestos != null && Comprobante40.Impuestos.Traslados != null)
                 {
                     foreach (CFDlibSerializer.Entities.Cfd40.ComprobanteImpuestosTraslado item in Comprobante40.Impuestos.Traslados)
                     {
@@ -202,7 +202,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         {
             try
             {
-                if (Comprobante40.Impuestos != null)
+                if (Comprobante40.Impuestos != null && Comprobante40.Impuestos.Retenciones != null)
                 {
                     foreach (CFDlibSerializer.Entities.Cfd40.ComprobanteImpuestosRetencion item in Comprobante40.Impuestos.Retenciones)
                     {
