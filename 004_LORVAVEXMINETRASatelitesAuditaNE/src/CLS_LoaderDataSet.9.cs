@@ -634,12 +634,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 
                 return listaTablas;
             }
-            catch (Exception)
+            catch (Exception E)
             {
-                // Any failure for any receipt discards every table built so far and returns null.
-                // An invoice with no receipts returns an empty list instead, so callers have to
-                // tell null apart from empty.
-                return null;
+                // Any failure for any receipt is passed on to the caller with its cause attached.
+                // An invoice with no receipts returns an empty list instead.
+                throw new Exception(E.Message, E);
             }
         }
 
@@ -689,7 +688,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             Row["FormaPago"] = Comprobante.formaDePago;
             Row["RFC"] = Comprobante.Receptor.rfc;
             Row["RazonSocial"] = Comprobante.Receptor.nombre;
-            // A null Domicilio throws here, with the same null result for the caller as an empty
+            // A null Domicilio throws here, with the same result for the caller as an empty
             // Conceptos list.
             Row["Calle"] = Comprobante.Receptor.Domicilio.calle;
             Row["NoExterior"] = Comprobante.Receptor.Domicilio.noExterior;
@@ -721,7 +720,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             // 600, Total = 4400. The deduction totals stay 0 when DeduccionesEntity is null.
             Row["Total"] = (TotalExcentoPercepciones + TotalGravadoPercepciones) - (TotalExcentoDeducciones + TotalGravadoDeducciones);
             // An empty Conceptos list throws here. Inside GetNominaBookDataSet_List that makes the
-            // whole call return null.
+            // whole call throw.
             Row["ConceptoPago"] = Comprobante.Conceptos[0].descripcion;
             Row["RegistroPatronal"] = Nomina.RegistroPatronal;
             Row["NumEmpleado"] = Nomina.NumEmpleado;
