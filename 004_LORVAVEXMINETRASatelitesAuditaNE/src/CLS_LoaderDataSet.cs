@@ -313,10 +313,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     XmlNode nodoPrincipal = xml.DocumentElement;
                     if (nodoPrincipal != null && nodoPrincipal.ChildNodes != null && nodoPrincipal.ChildNodes.Count > 0)
                     {
-                        foreach (XmlNode item in xml.ChildNodes)
+                        foreach (XmlNode item in nodoPrincipal.ChildNodes)
                         {
-                            if (nodoPrincipal.Name.Contains("Addenda") && nodoPrincipal.HasChildNodes)
-                                return nodoPrincipal;
+                            if (item.Name.Contains("Addenda") && item.HasChildNodes)
+                                return item;
                         }
                     }
                     else
@@ -352,7 +352,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     #region Complementos
                     if (node1.Name.ToString().Contains("cfdi:Complemento") && node1.HasChildNodes)
                     {
-                        foreach (XmlNode node2 in node1.ChildNodes)
+                        foreach (XmlNode node2 in node1.ChildNodes.Cast<XmlNode>().ToList())
                         {
                             if (node2.Name.ToString().ToUpper().Contains("nomina:Nomina".ToUpper()) || node2.Name.ToString().ToUpper().Contains("nomina12:Nomina".ToUpper()))
                             {
@@ -379,7 +379,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     {
                         foreach (XmlNode node2 in node1.ChildNodes)
                         {
-                            if (node2.Name.ToString().ToUpper().Contains("cfdi: Concepto".ToUpper()))
+                            if (node2.Name.ToString().ToUpper().Contains("cfdi:Concepto".ToUpper()))
                             {
                                 foreach (XmlNode node3 in node2.ChildNodes)
                                 {
