@@ -170,7 +170,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             try
             {
                 CLS_gMaestraSAT_BAL _gMaestraSATBAL = new CLS_gMaestraSAT_BAL();
-                CLS_gMaestraSAT_DAL _gMaestraSATDAL = new CLS_gMaestraSAT_DAL();
+                CLS_gMaestraSAT_DAL _gMaestraSATDAL = new CLS_gMaestraSAT_DAL() { ConnectionString = ConnectionString };
                 CLS_GeneralConfig_Info _ConfGeneralInfo = ConfGeneralBAL.GetGeneralConfigInfo();
                 // The default relative folder is resolved under the current directory, and a
                 // custom folder is used as given. Either way the session id becomes a subfolder,
@@ -450,7 +450,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 }
             }
             CLS_Log.Log("IMPORTANDO BOOKS ADICIONALES");
-            ImportBooksAdicionales(_ConfigLoadXml.GetDsAditionals(), ConnectionString);
+            MssgError += ImportBooksAdicionales(_ConfigLoadXml.GetDsAditionals(), ConnectionString);
             CLS_Log.Log("-------------------- IMPORTACION COMPLETA --------------------" + Environment.NewLine);
 
             return MssgError;
@@ -1073,9 +1073,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 }
                 return MssgError;
             }
-            catch
+            catch (Exception ex)
             {
-                return string.Empty;
+                return MssgError + ex.Message;
             }
 
         }
@@ -1182,7 +1182,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             {
                 System.Collections.Generic.List<string> filters = new System.Collections.Generic.List<string>();
                 for (int i = 0; i < colsName.Length; i++)
-                    filters.Add(string.Format("{0}='{1}'", colsName[i], row[i].ToString().Replace("'", "''")));
+                    filters.Add(row[i] == DBNull.Value
+                        ? string.Format("{0} IS NULL", colsName[i])
+                        : string.Format("{0}='{1}'", colsName[i], row[i].ToString().Replace("'", "''")));
                 output.ImportRow(dt.Select(string.Join(" AND ", filters))[0]);
             }
             dt = output;
