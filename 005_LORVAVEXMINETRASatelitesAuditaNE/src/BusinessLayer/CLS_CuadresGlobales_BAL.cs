@@ -310,7 +310,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 DataTable resultado = new DataTable();
                 // The project is looked up by name in the list loaded by
                 // GetPorcentajesMultiempresa; when no row matches, an empty table is returned.
-                DataRow[] projectDr = dtProjects.Select("PROJECTNAME = '" + proyecto + "'");
+                DataRow[] projectDr = dtProjects.Select("PROJECTNAME = '" + (proyecto ?? string.Empty).Replace("'", "''") + "'");
                 if (projectDr != null && projectDr.Length > 0)
                 {
                     string connection = SATWSProcess.CLS_Solicitud_BAL.getConneccion(Convert.ToInt32(Convert.ToString(projectDr[0]["PROJECTID"])));
@@ -418,6 +418,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     // The subset, and through it the report id, must exist before the button is
                     // built because the button references the subset id.
                     CLS_SubsetInfo oSubsetInfo = GetOrCreateNotImportedCFDISubset();
+                    if (oSubsetInfo == null)
+                        return false;
 
                     oCLS_ButtonInfo = new CLS_ButtonInfo
                     {
