@@ -226,9 +226,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 b.AppendLine("WHERE(M.NUM_DOC > 0) ");
                 b.AppendLine("AND M.ORIGENSAT LIKE 'RECIBOS DE NÓMINA' ");
                 // DATEADD/DATEDIFF from day 0 strips the time part, so the BETWEEN compares whole
-                // days and includes LastDate itself. The dates are written as MM-dd-yyyy, so the
-                // result depends on how the server parses that text.
-                b.AppendLine($"AND DATEADD(DD,0,DATEDIFF(DD,0,R.FECHAPAGOSAT)) BETWEEN DATEADD(DD,0,DATEDIFF(DD,0,'{FistDate.ToString("MM-dd-yyyy")}')) AND DATEADD(DD,0,DATEDIFF(DD,0,'{LastDate.ToString("MM-dd-yyyy")}')) ");
+                // days and includes LastDate itself. The dates are written as yyyyMMdd, which the
+                // server reads the same under any date format setting.
+                b.AppendLine($"AND DATEADD(DD,0,DATEDIFF(DD,0,R.FECHAPAGOSAT)) BETWEEN DATEADD(DD,0,DATEDIFF(DD,0,'{FistDate.ToString("yyyyMMdd")}')) AND DATEADD(DD,0,DATEDIFF(DD,0,'{LastDate.ToString("yyyyMMdd")}')) ");
                 b.AppendLine("SELECT ORIGENSAT, SERIESAT, FOLIOSAT, RFCRECEPTORSAT, RAZONSOCIALRECEPTORSAT, PERCEPCIONES, DEDUCCIONES, NETO, MONEDASAT, TIPOCAMBIOSAT, VERSIONSAT, TIPONOMINASAT, SERIES_FOLIOSSAT,");
                 b.AppendLine("TIPOREGIMENSAT, DEPARTAMENTOSAT, PUESTOSAT, NUMEMPLEADOSAT, PERIODICIDADPAGOSAT, FECHAPAGOSAT, FECHAINICIALPAGOSAT, FECHAFINALPAGOSAT ");
                 b.AppendLine("INTO #RECIBOS_2 ");
@@ -247,19 +247,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 b.AppendLine("OPEN #CURSOR_1 ");
                 b.AppendLine("FETCH #CURSOR_1 INTO @CLAVECONCEPTO, @CONCEPTO ");
                 b.AppendLine("WHILE @@FETCH_STATUS=0 BEGIN");
-                b.AppendLine("SET @QUERY = N'ALTER TABLE ##RECIBOS_2 ADD ['+@CLAVECONCEPTO+'-'+@CONCEPTO+'] NUMERIC(18,2)' ");
+                b.AppendLine("SET @QUERY = N'ALTER TABLE #RECIBOS_2 ADD '+QUOTENAME(@CLAVECONCEPTO+'-'+@CONCEPTO)+' NUMERIC(18,2)' ");
                 b.AppendLine("EXEC SP_EXECUTESQL @QUERY");
-                b.AppendLine("SET @QUERY = N'UPDATE ##RECIBOS_2 SET ['+@CLAVECONCEPTO+'-'+@CONCEPTO+'] = 0 ");
-                b.AppendLine("UPDATE(R2 ");
-                b.AppendLine("SET ['+@CLAVECONCEPTO+'-'+@CONCEPTO+'] = ISNULL(R1.IMPORTECONCEPTO,0) ");
+                b.AppendLine("SET @QUERY = N'UPDATE #RECIBOS_2 SET '+QUOTENAME(@CLAVECONCEPTO+'-'+@CONCEPTO)+' = 0 ");
+                b.AppendLine("UPDATE R2 ");
+                b.AppendLine("SET '+QUOTENAME(@CLAVECONCEPTO+'-'+@CONCEPTO)+' = ISNULL(R1.IMPORTECONCEPTO,0) ");
                 // The concept amount is the sum of taxed, exempt and deduction amounts. The rows
                 // are matched to receipts by SERIES_FOLIOSSAT.
                 b.AppendLine("FROM #RECIBOS_2 R2 INNER JOIN (SELECT CLAVECONCEPTO, CONCEPTOSAT, SERIES_FOLIOSSAT, (IMPORTEGRAVADOSAT+IMPORTEEXENTOSAT+DEDUCCIONIMPORTESAT) AS IMPORTECONCEPTO ");
                 b.AppendLine("FROM #RECIBOS_1 ");
                 // The quotes are tripled so the key and concept appear as quoted literals inside
-                // the dynamic SQL. A concept containing a quote or a closing bracket would change
-                // that text.
-                b.AppendLine("WHERE CLAVECONCEPTO='''+@CLAVECONCEPTO+''' AND  CONCEPTOSAT='''+@CONCEPTO+''') R1 ");
+                // the dynamic SQL. Quotes inside the key and concept are doubled so they stay
+                // part of the literal.
+                b.AppendLine("WHERE CLAVECONCEPTO='''+REPLACE(@CLAVECONCEPTO,'''','''''')+''' AND  CONCEPTOSAT='''+REPLACE(@CONCEPTO,'''','''''')+''') R1 ");
                 b.AppendLine("ON R2.SERIES_FOLIOSSAT = R1.SERIES_FOLIOSSAT' ");
                 b.AppendLine("EXEC SP_EXECUTESQL @QUERY ");
                 b.AppendLine("FETCH #CURSOR_1 INTO @CLAVECONCEPTO, @CONCEPTO END ");
@@ -297,32 +297,34 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             DataTable dt;
             try
             {
-                SqlConnection con = new SqlConnection(this.ConnectionString);
-                SqlCommand cmd = new SqlCommand("usp_RPT_AUDITANET_NOMIEXCEL_PAGINADO", con);
-                DataSet ds = new DataSet();
-                cmd.CommandType = System.Data.CommandType.StoredProcedure;
-                // The timeout is in seconds, so 999 is about 16.6 minutes.
-                cmd.CommandTimeout = 999;
-                con.Open();
-                cmd.Parameters.Clear();
-                cmd.CommandType = CommandType.StoredProcedure;
-                cmd.Parameters.AddWithValue("@FECHA_I", Fecha_inicial.ToString("MM-dd-yyyy"));
-                cmd.Parameters.AddWithValue("@FECHA_F", fecha_final.ToString("MM-dd-yyyy"));
-                cmd.Parameters.AddWithValue("@pag", Numero_pagina);
-                cmd.Parameters.AddWithValue("@tampag", TamañoPagina);
-                cmd.Parameters.AddWithValue("@count", Count);
-                SqlDataAdapter adp = new SqlDataAdapter(cmd);
-                adp.Fill(ds);
-                // The connection is closed only on success. If Fill throws, the catch rethrows
-                // without closing it.
-                con.Close();
-                if (ds != null && ds.Tables.Count > 0)
+                using (SqlConnection con = new SqlConnection(this.ConnectionString))
                 {
-                    dt = ds.Tables[0];
-                }
-                else
-                {
-                    dt = null;
+                    SqlCommand cmd = new SqlCommand("usp_RPT_AUDITANET_NOMIEXCEL_PAGINADO", con);
+                    DataSet ds = new DataSet();
+                    cmd.CommandType = System.Data.CommandType.StoredProcedure;
+                    // The timeout is in seconds, so 999 is about 16.6 minutes.
+                    cmd.CommandTimeout = 999;
+                    con.Open();
+                    cmd.Parameters.Clear();
+                    cmd.CommandType = CommandType.StoredProcedure;
+                    cmd.Parameters.AddWithValue("@FECHA_I", Fecha_inicial.ToString("MM-dd-yyyy"));
+                    cmd.Parameters.AddWithValue("@FECHA_F", fecha_final.ToString("MM-dd-yyyy"));
+                    cmd.Parameters.AddWithValue("@pag", Numero_pagina);
+                    cmd.Parameters.AddWithValue("@tampag", TamañoPagina);
+                    cmd.Parameters.AddWithValue("@count", Count);
+                    SqlDataAdapter adp = new SqlDataAdapter(cmd);
+                    adp.Fill(ds);
+                    // The connection is closed here on success. If Fill throws, the using block
+                    // disposes it before the catch rethrows.
+                    con.Close();
+                    if (ds != null && ds.Tables.Count > 0)
+                    {
+                        dt = ds.Tables[0];
+                    }
+                    else
+                    {
+                        dt = null;
+                    }
                 }
             }
             catch (Exception ex)
@@ -340,31 +342,33 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             DataTable dt;
             try
             {
-                SqlConnection con = new SqlConnection(this.ConnectionString);
-                SqlCommand cmd = new SqlCommand("SP_ENCABEZADO_COMPROBANTES_SAT", con);
-                DataSet ds = new DataSet();
-                cmd.CommandType = System.Data.CommandType.StoredProcedure;
-                // The timeout is in seconds, so 99999 is about 27.8 hours.
-                cmd.CommandTimeout = 99999;
-                con.Open();
-                cmd.Parameters.Clear();
-                cmd.CommandType = CommandType.StoredProcedure;
-                cmd.Parameters.AddWithValue("@FECHA_I", Fecha_inicial.ToString("MM-dd-yyyy"));
-                cmd.Parameters.AddWithValue("@FECHA_F", fecha_final.ToString("MM-dd-yyyy"));
-                cmd.Parameters.AddWithValue("@ORIGEN", origen);
-                cmd.Parameters.AddWithValue("@TDocumento", TDocumento);
-                cmd.Parameters.AddWithValue("@RFCEmisor", RFCEmisor);
-                cmd.Parameters.AddWithValue("@RFCReceptor", RFCReceptor);
-                SqlDataAdapter adp = new SqlDataAdapter(cmd);
-                adp.Fill(ds);
-                con.Close();
-                if (ds != null && ds.Tables.Count > 0)
+                using (SqlConnection con = new SqlConnection(this.ConnectionString))
                 {
-                    dt = ds.Tables[0];
-                }
-                else
-                {
-                    dt = null;
+                    SqlCommand cmd = new SqlCommand("SP_ENCABEZADO_COMPROBANTES_SAT", con);
+                    DataSet ds = new DataSet();
+                    cmd.CommandType = System.Data.CommandType.StoredProcedure;
+                    // The timeout is in seconds, so 99999 is about 27.8 hours.
+                    cmd.CommandTimeout = 99999;
+                    con.Open();
+                    cmd.Parameters.Clear();
+                    cmd.CommandType = CommandType.StoredProcedure;
+                    cmd.Parameters.AddWithValue("@FECHA_I", Fecha_inicial.ToString("MM-dd-yyyy"));
+                    cmd.Parameters.AddWithValue("@FECHA_F", fecha_final.ToString("MM-dd-yyyy"));
+                    cmd.Parameters.AddWithValue("@ORIGEN", origen);
+                    cmd.Parameters.AddWithValue("@TDocumento", TDocumento);
+                    cmd.Parameters.AddWithValue("@RFCEmisor", RFCEmisor);
+                    cmd.Parameters.AddWithValue("@RFCReceptor", RFCReceptor);
+                    SqlDataAdapter adp = new SqlDataAdapter(cmd);
+                    adp.Fill(ds);
+                    con.Close();
+                    if (ds != null && ds.Tables.Count > 0)
+                    {
+                        dt = ds.Tables[0];
+                    }
+                    else
+                    {
+                        dt = null;
+                    }
                 }
             }
             catch (Exception ex)
@@ -383,30 +387,32 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             DataTable dt;
             try
             {
-                SqlConnection con = new SqlConnection(this.ConnectionString);
-                SqlCommand cmd = new SqlCommand("SP_DETALLE_COMPROBANTES_SAT", con);
-                DataSet ds = new DataSet();
-                cmd.CommandType = System.Data.CommandType.StoredProcedure;
-                cmd.CommandTimeout = 99999;
-                con.Open();
-                cmd.Parameters.Clear();
-                cmd.CommandType = CommandType.StoredProcedure;
-                cmd.Parameters.AddWithValue("@FECHA_I", Fecha_inicial.ToString("MM-dd-yyyy"));
-                cmd.Parameters.AddWithValue("@FECHA_F", fecha_final.ToString("MM-dd-yyyy"));
-                cmd.Parameters.AddWithValue("@ORIGEN", origen);
-                cmd.Parameters.AddWithValue("@TDocumento", TDocumento);
-                cmd.Parameters.AddWithValue("@RFCEmisor", RFCEmisor);
-                cmd.Parameters.AddWithValue("@RFCReceptor", RFCReceptor);
-                SqlDataAdapter adp = new SqlDataAdapter(cmd);
-                adp.Fill(ds);
-                con.Close();
-                if (ds != null && ds.Tables.Count > 0)
+                using (SqlConnection con = new SqlConnection(this.ConnectionString))
                 {
-                    dt = ds.Tables[0];
-                }
-                else
-                {
-                    dt = null;
+                    SqlCommand cmd = new SqlCommand("SP_DETALLE_COMPROBANTES_SAT", con);
+                    DataSet ds = new DataSet();
+                    cmd.CommandType = System.Data.CommandType.StoredProcedure;
+                    cmd.CommandTimeout = 99999;
+                    con.Open();
+                    cmd.Parameters.Clear();
+                    cmd.CommandType = CommandType.StoredProcedure;
+                    cmd.Parameters.AddWithValue("@FECHA_I", Fecha_inicial.ToString("MM-dd-yyyy"));
+                    cmd.Parameters.AddWithValue("@FECHA_F", fecha_final.ToString("MM-dd-yyyy"));
+                    cmd.Parameters.AddWithValue("@ORIGEN", origen);
+                    cmd.Parameters.AddWithValue("@TDocumento", TDocumento);
+                    cmd.Parameters.AddWithValue("@RFCEmisor", RFCEmisor);
+                    cmd.Parameters.AddWithValue("@RFCReceptor", RFCReceptor);
+                    SqlDataAdapter adp = new SqlDataAdapter(cmd);
+                    adp.Fill(ds);
+                    con.Close();
+                    if (ds != null && ds.Tables.Count > 0)
+                    {
+                        dt = ds.Tables[0];
+                    }
+                    else
+                    {
+                        dt = null;
+                    }
                 }
             }
             catch (Exception ex)
