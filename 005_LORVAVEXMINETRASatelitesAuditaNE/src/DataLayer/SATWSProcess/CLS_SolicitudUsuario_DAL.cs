@@ -41,8 +41,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         }
 
         /// <summary>
-        /// The value is shared across all instances and threads, and each instance method
-        /// overwrites it before use. Methods that need isolation read the name into a local
+        /// The value is shared across all instances and threads, and the constructor and the
+        /// ConnectionString setter overwrite it. Instance methods read the name into a local
         /// variable instead.
         /// </summary>
         public static string HeaderTableName = "SolicitudUsuario";
@@ -80,7 +80,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             // ConnectionString. An empty name makes the method return null without running a
             // query.
             MaestraDal = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
-            HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
+            string HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
 
             if (!String.IsNullOrEmpty(HeaderTableName))
             {
@@ -102,7 +102,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         public EntityObjects.SATWSProcess.CLS_SolicitudUsuario_Info GetEntityObject(string Id)
         {
             MaestraDal = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
-            HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
+            string HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
 
             if (!String.IsNullOrEmpty(HeaderTableName))
             {
@@ -170,7 +170,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             try
             {
                 MaestraDal = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
-                HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
+                string HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
 
                 if (SolicitudUsuario != null)
                 {
@@ -223,7 +223,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             try
             {
                 MaestraDal = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
-                HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
+                string HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
 
                 if (SolicitudUsuario != null)
                 {
@@ -274,7 +274,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         public int Delete(int Id)
         {
             MaestraDal = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
-            HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
+            string HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
 
             // Soft delete: the row is kept and NUM_DOC is negated (e.g. 42 becomes -42), so every
             // query filtering NUM_DOC > 0 stops seeing it. Deleting the same Id twice matches
@@ -461,7 +461,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             DataTable ret = null;
             try
             {
-                HeaderTableName = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString }.GetHeaderTableName(BookName);
+                string HeaderTableName = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString }.GetHeaderTableName(BookName);
                 if (!string.IsNullOrEmpty(HeaderTableName))
                 {
                     // Columns are renamed for the caller. The TipoComprobante value is returned
@@ -636,12 +636,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 squery.AppendLine(String.Format("ORDER BY {0} DESC", NOMBRECAMPOS.NUM_DOC)); //NUM_DOC DESC
 
                 DataTable dtResult = SqlHelper.ExecuteDatatable(squery.ToString(), ConnectionString);
-                // An empty result is turned into an exception, and the catch below turns any
-                // failure into null. Callers get null rather than an empty list, both when nothing
-                // is found and when an error occurs.
+                // An empty result gives null rather than an empty list; any failure is rethrown
+                // by the catch below.
                 if (dtResult == null || dtResult.Rows.Count < 1)
                 {
-                    throw new Exception("No se encontraron registros");
+                    return null;
                 }
 
                 foreach (DataRow row in dtResult.Rows)
@@ -652,9 +651,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
 
                 return ListInfo;
             }
-            catch (Exception)
+            catch (Exception e)
             {
-                return null;
+                throw new Exception("GetSolicitudUsuarioMetadata: " + e.Message);
             }
         }
 
@@ -745,8 +744,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 StringBuilder SQL = new StringBuilder();
                 SQL.AppendLine("SELECT * FROM " + HeaderTableName + " WHERE NUM_DOC > 0");
                 // Requests that have both kinds of download and checked metadata, but where
-                // neither the CFDI check nor the SAT request check is done yet. As above, an empty
-                // result or an error yields null.
+                // neither the CFDI check nor the SAT request check is done yet. An empty result
+                // yields null.
                 SQL.AppendLine("AND CFDI = 'true'");
                 SQL.AppendLine("AND Metadatos = 'true'");
                 SQL.AppendLine("AND CheckMetadatos = 'true'");
@@ -754,7 +753,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 SQL.AppendLine("AND CheckSolicitudesSAT = 'false'");
 
                 DataTable dtResult = SqlHelper.ExecuteDatatable(SQL.ToString(), ConnectionString);
-                if (dtResult == null || dtResult.Rows.Count <= 0) { throw new Exception(); }
+                if (dtResult == null || dtResult.Rows.Count <= 0) { return null; }
 
                 foreach (DataRow row in dtResult.Rows)
                 {
@@ -764,9 +763,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
 
                 return ListInfo;
             }
-            catch (Exception)
+            catch (Exception e)
             {
-                return null;
+                throw new Exception("GetSolicitudesUsuarioParaConteo: " + e.Message);
             }
         }
 
@@ -797,7 +796,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
 
                 DataTable dtResult = SqlHelper.ExecuteDatatable(SQL.ToString(), ConnectionString);
 
-                if (dtResult == null || dtResult.Rows.Count <= 0) { throw new Exception("No existe Solicitud Usuario"); }
+                if (dtResult == null || dtResult.Rows.Count <= 0) { return null; }
 
                 foreach (DataRow row in dtResult.Rows)
                 {
@@ -810,9 +809,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
 
                 return ListInfo;
             }
-            catch (Exception)
+            catch (Exception e)
             {
-                return null;
+                throw new Exception("GetSolicitudesUsuarioParaPorcentaje: " + e.Message);
             }
         }
     }
