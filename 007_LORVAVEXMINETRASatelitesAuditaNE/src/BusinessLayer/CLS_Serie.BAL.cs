@@ -218,8 +218,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 tmpFld = new CLS_Template_Fields();
                 // Fields marked SectionType 'D' use their own coordinates. Their Y values repeat
                 // those of the 'E' group, so the two groups are positioned independently.
-                tmpFld.Coord_X = 20;
-                tmpFld.Coord_Y = 85;
+                tmpFld.Coord_X = 5;
+                tmpFld.Coord_Y = 65;
                 tmpFld.Description = "Numero Aprovacion";
                 tmpFld.Documentation = "Numero de aprovacion SAT";
                 tmpFld.FieldName = "ApprovalNumber";
