@@ -203,7 +203,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // The JSON query result can arrive on any step, so it is detected by URL before
                 // the step switch; the import then starts the logout.
                 if (e.Url.AbsoluteUri.StartsWith("https://ptscvisorcfdi.clouda.sat.gob.mx/Bridge/ConsultaIngreso/?rfc="))
+                {
                     ImportVisorSAT();
+                    return;
+                }
 
                 Wait(1);
 
@@ -240,6 +243,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // does not navigate to logout again.
                 if (CurrentStep != Steps.LogOut)
                 {
+                    CurrentStep = Steps.LogOut;
                     HideWebBrowser.Navigate(Links.Declaraciones.LogOut);
                 }
 
@@ -357,7 +361,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         {
                             if (it.InnerText.Trim() == Year.ToString())
                             {
-                                itemyear.SetAttribute("selected", "true");
+                                it.SetAttribute("selected", "true");
                                 itemyear.InvokeMember("onchange");
                                 break;
                             }
