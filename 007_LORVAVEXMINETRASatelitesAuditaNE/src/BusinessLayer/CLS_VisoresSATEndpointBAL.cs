@@ -88,6 +88,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
         public CLS_VisoresSATEndpointBAL(System.Windows.Forms.WebBrowser webBrowser) : base(webBrowser)
         {
+            VisorJSONCollection = new Dictionary<int, string>();
+            RegimenesAmpliadoCollection = new Dictionary<int, string>();
         }
 
         public override void Start(CLS_FielTemporalInfo _FielConfig)
