@@ -65,7 +65,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         for (int j = 0; j < Columns.Count; j++)
                         {
                             object Cel = Results[j];
-                            XmlData[Columns[j]] = Cel;
+                            XmlData[j] = Cel;
                         }
 
                         // The base amount is Subtotal minus Descuento, with null read as 0. For
@@ -104,17 +104,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         if (i == RowsPerSheet)
                         {
                             i = 0;
-                            // ChangesData removes columns and renames tax columns on the shared
-                            // ResultsData table. After the first batch, later rows no longer have
-                            // XMLSAT, IEPS, IVA or ISH under those names, so the per-row lookups
-                            // above depend on this running only once.
-                            ChangesData(Impuesto);
-                            // firstTime is passed unchanged on every batch. When it is true, each
-                            // batch creates the file again instead of adding to it. To write
-                            // several batches into one workbook, firstTime must be false, which
-                            // also assumes the file already exists.
+                            // ChangesData removes columns and renames tax columns on the batch
+                            // table, so later rows are buffered in a fresh table with the original
+                            // columns, and the tax table is passed as a copy so it stays intact.
+                            DataTable Pending = ResultsData.Clone();
+                            ChangesData(Impuesto != null ? Impuesto.Copy() : null);
+                            // Only the first batch may create the file; later batches add to it.
                             Process(firstTime, FileNameExcel);
+                            firstTime = false;
                             ResultsData.Clear();
+                            ResultsData = Pending;
                         }
                     }
                     // This writes the rows left over after the last full batch. If the query
