@@ -44,7 +44,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             else
                 this.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString;
 
-            MetadatosSATDAL = new CLS_MetadatosSAT_DAL(ConnectionString);
+            MetadatosSATDAL = new CLS_MetadatosSAT_DAL(this.ConnectionString);
         }
 
         public CLS_MetadatoSAT_Info GetEntityObject(int Id) 
@@ -110,9 +110,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
         public DataTable ImportMetadata(DataTable data)
         {
+            SqlConnection ConnectionProject = null;
             try
             {
-                SqlConnection ConnectionProject = new SqlConnection(ConnectionString);
+                ConnectionProject = new SqlConnection(ConnectionString);
                 ConnectionProject.Open();
                 // The "#" prefix makes this a session-local temp table, so it exists only on
                 // ConnectionProject. Bulk copy and the stored procedure must run on this same open
@@ -165,6 +166,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             {
                 // Any failure, including one from the procedure, is rethrown as a plain Exception
                 // with this prefix. The original exception type and stack trace are lost.
+                if (ConnectionProject != null) ConnectionProject.Dispose();
                 throw new Exception("ImportMetadata: " + ex.Message);
             }
         }
