@@ -163,9 +163,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         //Crea estr. de tabla de acuerdo a la entidad y pasa como parámetro al SP "SP_BulkInsertToTables"
         public DataTable ImportMetadata(DataTable data)
         {
+            SqlConnection connection = null;
             try
             {
-                SqlConnection connection = new SqlConnection(ConnectionString);
+                connection = new SqlConnection(ConnectionString);
                 connection.Open();
                 // The name starts with '#', so SQL Server makes a session-local temporary table.
                 // It only exists while this connection stays open, so creating it, bulk-copying
@@ -190,12 +191,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 // The bool is formatted as True, and 600 is the command timeout in seconds.
                 DataTable tabledata = SqlHelper.ExecuteDatatable(string.Format("EXEC [dbo].[SP_BulkInsertToTables] '{0}', '{1}', '{2}', '{3}', 'UUID', {4}", iniciales, DestinationTableTemp, BookName, FieldNameCollection, true), connection, 600);
 
-                // A non-empty ERRORMESSAGE returned by the procedure is read but not acted on, so
-                // import errors reported this way never reach the caller.
+                // A non-empty ERRORMESSAGE returned by the procedure is raised as an exception, so
+                // import errors reported this way reach the caller.
                 if (tabledata != null && tabledata.Rows.Count > 0)
                 {
                     if (!string.IsNullOrEmpty(tabledata.Rows[0]["ERRORMESSAGE"].ToString()))
                     {
+                        throw new Exception(tabledata.Rows[0]["ERRORMESSAGE"].ToString());
                     }
                 }
                 connection.Close();
@@ -208,6 +210,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             catch (Exception ex)
             {
                 throw new Exception("ImportMetadata: " + ex.Message);
+            }
+            finally
+            {
+                if (connection != null) connection.Dispose();
             }
         }
 
