@@ -968,7 +968,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 query.AppendLine("\tSET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(Fecha_Factura)'+ CHAR(13)");
                 query.AppendLine("END ELSE BEGIN");
                 query.AppendLine("\tIF (@TIPOFECHA=1) BEGIN");
-                query.AppendLine("\t\tSET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
+                query.AppendLine("\t\tSET @SQL= @SQL + 'YEAR(FECHA_TIMBRADO),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
                 query.AppendLine("\tEND");
                 query.AppendLine("END");
                 query.AppendLine("SET @SQL= @SQL + 'FROM ' +@BOOKREPORTE+CHAR(13)");
@@ -992,7 +992,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 query.AppendLine("\tSET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(Fecha_Factura)'+ CHAR(13)");
                 query.AppendLine("END ELSE BEGIN");
                 query.AppendLine("\tIF (@TIPOFECHA=1) BEGIN");
-                query.AppendLine("\t\tSET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
+                query.AppendLine("\t\tSET @SQL= @SQL + 'YEAR(FECHA_TIMBRADO),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
                 query.AppendLine("\tEND");
                 query.AppendLine("END");
                 query.AppendLine("SET @SQL= @SQL + 'FROM ' +@BOOKREPORTE+CHAR(13)");
@@ -1149,7 +1149,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 query.AppendLine("\tSET @SQL='UPDATE  R1 '+ CHAR(13)");
                 query.AppendLine("\tSET @SQL= @SQL + 'SET R1.'+ @CAMPOUSD +'  = R2.SUBTOTAL_USD '+ CHAR(13)");
                 query.AppendLine("\tSET @SQL= @SQL + 'FROM #RESUMENXANIOMES R1  '+ CHAR(13)");
-                query.AppendLine("\tSET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID  = R2.ID AND R2.TIPO = R1.TIPO'+ CHAR(13)");
+                query.AppendLine("\tSET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID  = R2.ID AND R2.TIPO = R1.TIPO AND ISNULL(R2.MONEDA,'''') = ISNULL(R1.MONEDA,'''')'+ CHAR(13)");
                 // The join filters on the numeric month @MESINT, since #RESUMEN stores MES as an
                 // int and not as a name. Rows with no activity that month remain NULL.
                 query.AppendLine("\tSET @SQL= @SQL + 'WHERE R2.CANCELADO= R1.CANCELADO AND R2.ANIO='+ CAST(@ANIO AS NVARCHAR(50)) +' AND R2.MES='+CAST(@MESINT AS NVARCHAR(50))+ CHAR(13)");
@@ -1158,7 +1158,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 query.AppendLine("\tSET @SQL='UPDATE  R1 '+ CHAR(13)");
                 query.AppendLine("\tSET @SQL= @SQL + 'SET R1.'+ @CAMPOMXN +' = R2.SUBTOTAL_MXN '+ CHAR(13)");
                 query.AppendLine("\tSET @SQL= @SQL + 'FROM #RESUMENXANIOMES R1 '+ CHAR(13)");
-                query.AppendLine("\tSET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID = R2.ID AND R2.TIPO = R1.TIPO  '+ CHAR(13)");
+                query.AppendLine("\tSET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID = R2.ID AND R2.TIPO = R1.TIPO AND ISNULL(R2.MONEDA,'''') = ISNULL(R1.MONEDA,'''')  '+ CHAR(13)");
                 query.AppendLine("\tSET @SQL= @SQL + 'WHERE R2.CANCELADO= R1.CANCELADO AND R2.ANIO='+ CAST(@ANIO AS NVARCHAR(50)) +' AND R2.MES='+CAST(@MESINT AS NVARCHAR(50))+ CHAR(13)");
                 query.AppendLine("\tEXECUTE SP_EXECUTESQL @SQL\t");
                 query.AppendLine("");
@@ -1717,7 +1717,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 query.AppendLine("UPDATE #TMP SET MES =");
                 query.AppendLine("CASE WHEN MES= 'Enero' THEN '(01) Enero' ");
                 query.AppendLine("	 WHEN MES= 'Febrero' THEN '(02) Febrero' ");
-                query.AppendLine("	 WHEN MES= 'Marzo' THEN '(03 )Marzo' ");
+                query.AppendLine("	 WHEN MES= 'Marzo' THEN '(03) Marzo' ");
                 query.AppendLine("	 WHEN MES= 'Abril' THEN '(04) Abril'");
                 query.AppendLine("	 WHEN MES= 'Mayo' THEN '(05) Mayo'");
                 query.AppendLine("	 WHEN MES= 'Junio' THEN '(06) Junio'");
