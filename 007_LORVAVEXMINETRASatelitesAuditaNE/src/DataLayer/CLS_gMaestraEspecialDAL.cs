@@ -180,22 +180,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 if (Dset.Tables.Contains("Impuestos"))
                                     if (Dset.Tables["Impuestos"].Rows.Count > 0)
                                     {
-                                        // A single CLS_Impuestos instance is reused for all
-                                        // matching Impuestos rows of this payment. A later row
-                                        // overwrites its totals and lists.
+                                        // A new CLS_Impuestos instance is created for each
+                                        // matching Impuestos row of this payment.
                                         CLS_Impuestos liImp = new CLS_Impuestos();
                                         List<CLS_Impuestos> liImpuestosDR = new List<CLS_Impuestos>();
                                         // Impuestos rows are matched by Pago_Id. The same lookup
                                         // for any other parent of Impuestos is not shown here.
                                         foreach (DataRow item2 in Dset.Tables["Impuestos"].Rows)
                                         {
-                                            // The liImp instance is added for every Impuestos row,
-                                            // whether it matches or not. The count of
-                                            // liImpuestosDR therefore equals the total Impuestos
-                                            // row count. With 3 Impuestos rows in the file, each
-                                            // payment gets 3 references to the same object.
+                                            // A liImp instance is added only for Impuestos rows
+                                            // that match this payment.
                                             if (item2["Pago_Id"].ToString() == item["Pago_Id"].ToString())
                                             {
+                                                liImp = new CLS_Impuestos();
                                                 if (Dset.Tables["Impuestos"].Columns.Contains("TotalImpuestosRetenidos"))
                                                     liImp.TotalImpuestosRetenidos = item2["TotalImpuestosRetenidos"].ToString() == "" ? "0" : item2["TotalImpuestosRetenidos"].ToString();
                                                 if (Dset.Tables["Impuestos"].Columns.Contains("TotalImpuestosTrasladados"))
@@ -277,8 +274,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                                 }
                                                             }
                                                         }
+                                                liImpuestosDR.Add(liImp);
                                             }
-                                            liImpuestosDR.Add(liImp);
                                             Pago.Impuestos = liImpuestosDR;
                                         }
                                     }
@@ -389,6 +386,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             break;
                                     }
                                 }
+                                MiComercioExterior.Emisor = MiEmisor;
                                 // Only direct children named "cce11:Domicilio" are read. This
                                 // assumes Domicilio on CLS_Emisor is already created, otherwise
                                 // the setters throw NullReferenceException.
@@ -431,10 +429,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     MiEmisor.Domicilio.CodigoPostal = MiAtributo.Value;
                                                     break;
                                             }
-                                            // Emisor is assigned only when a Domicilio attribute
-                                            // exists. A Curp with no address is read but never
-                                            // attached. The same applies to Receptor and
-                                            // Destinatario.
+                                            // Emisor is also assigned once its own attributes are
+                                            // read, so a Curp with no address is kept. The same
+                                            // applies to Receptor and Destinatario.
                                             if (MiEmisor != null)
                                                 MiComercioExterior.Emisor = MiEmisor;
                                         }
@@ -472,6 +469,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             break;
                                     }
                                 }
+                                MiComercioExterior.Receptor = MiReceptor;
                                 foreach (XmlNode MiDomicilio in MiNodo.ChildNodes)
                                 {
                                     if (MiDomicilio.Name == "cce11:Domicilio")
@@ -537,6 +535,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             break;
                                     }
                                 }
+                                MiComercioExterior.Destinatario = MiDestinatario;
                                 foreach (XmlNode MiDomicilio in MiNodo.ChildNodes)
                                 {
                                     if (MiDomicilio.Name == "cce11:Domicilio")
@@ -613,11 +612,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 }
                                 foreach (XmlNode MiMercancia in MiNodo.ChildNodes)
                                 {
-                                    // DescripcionEspecifica is created once per supplement. Every
-                                    // Mercancia adds the same instance, and later descriptions
-                                    // overwrite earlier ones.
+                                    // A new DescripcionEspecifica is created for each description
+                                    // node, so goods do not share descriptions.
                                     if (MiMercancia.Name == "cce11:DescripcionesEspecificas")
                                     {
+                                        DescripcionEspecifica = new CLS_DescripcionEspecifica();
                                         foreach (XmlAttribute MiAtributo in MiMercancia.Attributes)
                                         {
                                             switch (MiAtributo.Name.ToLower())
