@@ -113,8 +113,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             gMaestraInfo.EstatusSAT = row["EstatusSAT"].ToString();
                         if (row["FechaIniSAT"] != DBNull.Value && !String.IsNullOrWhiteSpace(Convert.ToString(row["FechaIniSAT"])))
                             gMaestraInfo.FechaIniSAT = row["FechaIniSAT"].ToString();
-                        if (row["FechaCancelacionSAT"] != DBNull.Value && !String.IsNullOrWhiteSpace(Convert.ToString(row["FechaCancelacionSAT"])))
-                            gMaestraInfo.FechaUltSAT = row["FechaCancelacionSAT"].ToString();
+                        if (row["FechaUltSAT"] != DBNull.Value && !String.IsNullOrWhiteSpace(Convert.ToString(row["FechaUltSAT"])))
+                            gMaestraInfo.FechaUltSAT = row["FechaUltSAT"].ToString();
                         if (row["MontoPagoSAT"] != DBNull.Value && !String.IsNullOrWhiteSpace(Convert.ToString(row["MontoPagoSAT"])))
                             gMaestraInfo.MontoPago = Convert.ToDecimal(row["MontoPagoSAT"]);
                         if (row["FechaCancelacionSAT"] != DBNull.Value && !String.IsNullOrWhiteSpace(row["FechaCancelacionSAT"].ToString()))
