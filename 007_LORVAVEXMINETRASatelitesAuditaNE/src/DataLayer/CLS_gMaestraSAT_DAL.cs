@@ -38,7 +38,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         queryString = queryString + (string.Format(" AND (ISNULL(Maestra.{0},0)=0) ;", this.FieldName.Cancelado));
                     queryString = queryString.Replace("@ANIO", Anio.ToString());
                     queryString = queryString.Replace("@MES", "'" + (Mes ?? string.Empty).Replace("'", "''") + "'");
-                    queryString = queryString.Replace("@ORIGEN", Origen);
+                    queryString = queryString.Replace("@ORIGEN", (Origen ?? string.Empty).Replace("'", "''"));
                     SqlHelper.ExecuteDatatable(queryString, Connection, 1800);
 
                     return true;
