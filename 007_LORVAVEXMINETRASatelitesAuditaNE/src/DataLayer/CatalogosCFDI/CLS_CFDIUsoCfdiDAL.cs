@@ -156,10 +156,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
             try
             {
                 // Create a new WebClient instance.
-                WebClient myWebClient = new WebClient();
-
-                // Concatenate the domain with the Web resource filename. 
-                myWebClient.DownloadFile(new Uri(string.Format("{0}{1}", CatalogosSATWebFolder, CatalogoExcelFileName)), ExcelFileName);
+                using (WebClient myWebClient = new WebClient())
+                {
+                    // Concatenate the domain with the Web resource filename. 
+                    myWebClient.DownloadFile(new Uri(string.Format("{0}{1}", CatalogosSATWebFolder, CatalogoExcelFileName)), ExcelFileName);
+                }
                 return true;
             }
             catch (Exception)
