@@ -285,7 +285,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     default: throw new Exception("Tipo de comprobante no valido.");
                 }
                 //Finalizar la sentencia cuando obtenemos los metadatos necesarios.
-                strSql += string.Format("AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial, FechaFinal);
+                strSql += string.Format("AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial.ToString("s"), FechaFinal.ToString("s"));
                 //Obtener tabla de resultados
                 DataTable table = SqlHelper.ExecuteDatatable(strSql, ConnectionString);
                 //Obtener el número de registros encontrados.
@@ -441,11 +441,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 {
                     //Generar la rurina con el string builder para agregar las líneas.
                     StringBuilder strSql = new StringBuilder();
-                    // Both ends compare against a midnight date string, so with "<=" rows on
-                    // FinalDate after 00:00 are not returned. The per-day filters below only see
-                    // what this query loaded.
+                    // The upper bound is the day after FinalDate with "<", so every row on
+                    // FinalDate is returned. The per-day filters below only see what this query
+                    // loaded.
                     strSql.AppendLine("SELECT * FROM " + HeaderTableName + " WHERE FechaEmision >= '" + InitialDate.ToString("yyyy-MM-dd") + "'");
-                    strSql.AppendLine("AND FechaEmision <= '" + FinalDate.ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
+                    strSql.AppendLine("AND FechaEmision < '" + FinalDate.AddDays(1).ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
                     strSql.AppendLine("ORDER BY FechaEmision");
 
                     //Generar la sentencia a SQL para la obtención de metadatos entre las fechas.
