@@ -248,6 +248,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             // Soft delete: the key is negated rather than the row being removed, so id 42 becomes
             // -42. That is why every read here filters on NUM_DOC > 0. Deleting the same id twice
             // matches no row the second time, because the row now holds -42.
+            if (string.IsNullOrEmpty(HeaderTableName))
+                return 0;
             sqlString = string.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1}; SELECT @@RowCount ", HeaderTableName, Id);
 
             return Convert.ToInt32(SqlHelper.ExecuteNonQuery(sqlString, ConnectionString));
@@ -351,9 +353,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         throw new Exception("Tipo de comprobante no valido.");
                 }
 
-                // The dates are inserted using DateTime's default ToString. How they are read
-                // therefore depends on the current culture and on the server's date settings.
-                localquery += string.Format("AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial, FechaFinal);
+                // The dates are inserted in the sortable "s" format, so they read the same
+                // regardless of the current culture and the server's language settings.
+                localquery += string.Format("AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial.ToString("s"), FechaFinal.ToString("s"));
 
                 return Convert.ToInt32(SqlHelper.ExecuteDatatable(localquery, ConnectionString).Rows[0]["REGISTROS"]);
             }
@@ -368,9 +370,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             try
             {
                 string PHPMetadatosHeaderName = MaestraDal.GetHeaderTableName(BookName);
-                string localquery = "SELECT * FROM " + PHPMetadatosHeaderName + " WHERE Estatus = 0 AND FechaEmision BETWEEN '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND '" + FechaFinal.ToString("yyyy-MM-dd") + "'";
-                // Estatus = 0 selects canceled records. The range ends with '<=' on a bare date,
-                // which compares as midnight of FechaFinal.
+                string localquery = "SELECT * FROM " + PHPMetadatosHeaderName + " WHERE Estatus = 0 AND NUM_DOC > 0 AND FechaEmision >= '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND FechaEmision < '" + FechaFinal.AddDays(1).ToString("yyyy-MM-dd") + "'";
+                // Estatus = 0 selects canceled records. The range ends with '<' on the day after
+                // FechaFinal, so the whole last day is included.
                 return SqlHelper.ExecuteDatatable(localquery, ConnectionString);
             }
             catch (Exception ) { throw; }
@@ -515,10 +517,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 {
                     StringBuilder strquery = new StringBuilder();
                     strquery.AppendLine("SELECT * FROM " + headerTable + " WHERE FechaEmision >= '" + InitialDate.ToString("yyyy-MM-dd") + "'");
-                    // Unlike the other range queries, this bound is '<=' on the bare date, which
-                    // compares as midnight. Rows on FinalDate after 00:00:00 are not returned. The
+                    // Like the other range queries, this bound is '<' on the day after FinalDate,
+                    // so rows on FinalDate after 00:00:00 are returned. The
                     // per-day counts below then see only what this query fetched.
-                    strquery.AppendLine("AND FechaEmision <= '" + FinalDate.ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
+                    strquery.AppendLine("AND FechaEmision < '" + FinalDate.AddDays(1).ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
                     strquery.AppendLine("ORDER BY FechaEmision");
 
                     string localquery = strquery.ToString();
