@@ -130,8 +130,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // end date is padded to 23:59:59 so rows from the final day are kept, e.g.
                 // 03/31/2024 becomes #03/31/2024 23:59:59#.
                 DataRow[] Rows = tablaTemporal.Select("FechaEmision  >= #" + StartDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + EndDate.ToString("MM/dd/yyyy 23:59:59") + "#");
-                // CopyToDataTable throws when the filter matches no rows, so an empty range ends
-                // in the wrapped exception below.
+                // CopyToDataTable throws when the filter matches no rows, so an empty range drops
+                // the staging table and returns before it.
+                if (Rows.Length == 0)
+                {
+                    DropTableTemp(nameTable);
+                    return;
+                }
                 DataTable DT = Rows.CopyToDataTable();
                 // The source table carries a "No" column that is not in the staging table, so it
                 // is removed before the bulk copy.
@@ -160,7 +165,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // Snapshots only the stored rows whose emission date falls in the range, so the
                 // join below compares the staged rows against that slice and not the whole table.
                 // SELECT INTO fails if dbMDTemp is left over from an earlier run.
-                query += " select * into dbMDTemp from dbMetaDatos WHERE CONVERT(DATE, FechaEmision) between '" + StartDate.ToString("MM/dd/yyyy") + "' and '" + EndDate.ToString("MM/dd/yyyy") + "'";
+                query += " select * into dbMDTemp from dbMetaDatos WHERE CONVERT(DATE, FechaEmision) between '" + StartDate.ToString("yyyyMMdd") + "' and '" + EndDate.ToString("yyyyMMdd") + "'";
                 query += "insert into dbMetaDatos (UUID,RFCEmisor,NombreEmisor,RfcReceptor,NombreReceptor,RfcPac,FechaEmision,FechaCertificacionSat,Monto,EfectoComprobante,Estatus,fechacancelacion) ";
                 query += "select Tm.UUID,Tm.RFCEmisor,Tm.NombreEmisor,Tm.RfcReceptor,Tm.NombreReceptor,Tm.RfcPac,Tm.FechaEmision,Tm.FechaCertificacionSat,Tm.Monto,Tm.EfectoComprobante,Tm.Estatus,Tm.fechacancelacion from dbMDTemp M ";
                 // Tm is on the preserved side of the right outer join, so a staged row with no
@@ -177,10 +182,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 query += " BEGIN CATCH ";
                 query += " ";
                 // On failure the transaction is rolled back and both work tables are dropped here,
-                // inside SQL. The caller never sees an exception from this branch.
+                // inside SQL. The original error is then raised again to the caller.
                 query += " ROLLBACK TRANSACTION [Tran1] ";
                 query += " drop table dbMDTemp ";
                 query += " drop table " + nameTable + " ";
+                query += " ;THROW; ";
                 query += " ";
                 query += " END CATCH   ";
                 query += " ";
