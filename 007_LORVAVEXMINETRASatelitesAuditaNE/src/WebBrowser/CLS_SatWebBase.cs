@@ -124,6 +124,23 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
             return data; 
         }
 
+        /// <summary>
+        /// Pumps messages until the page loaded after the form submit replaces the given document,
+        /// or 10 seconds pass.
+        /// </summary>
+        private void WaitForSubmittedPage(HtmlDocument previousDocument)
+        {
+            DateTime limit = DateTime.Now.AddSeconds(10);
+            while (DateTime.Now < limit
+                && (HideWebBrowser.Document == null
+                    || HideWebBrowser.Document == previousDocument
+                    || HideWebBrowser.ReadyState != WebBrowserReadyState.Complete))
+            {
+                Application.DoEvents();
+                Thread.Sleep(50);
+            }
+        }
+
         #region e.FIRMA
         /// <summary>
         /// Iniciar sesión con EFirma
@@ -250,9 +267,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
                 // fert has to be filled before FirmaGenerica runs, because the function submits
                 // the form immediately.
                 HideWebBrowser.Document.GetElementById("fert").SetAttribute("value", fSAT);
-                // This call submits certform and navigation starts. The error div read next may
-                // still belong to the current page.
+                // This call submits certform and navigation starts. The error div is read once the
+                // response page has loaded.
+                HtmlDocument previousDocument = HideWebBrowser.Document;
                 HideWebBrowser.Document.InvokeScript("FirmaGenerica");
+                WaitForSubmittedPage(previousDocument);
 
                 // A revoked e.firma is detected only by this exact text inside divError. Any other
                 // message goes unnoticed here.
@@ -397,7 +416,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
                 // fert must be set before the script submits the form.
                 HideWebBrowser.Document.GetElementById("fert").SetAttribute("value", fSAT);
                 if (callback != null) callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWLOADING", MssgDet = "Lanzar la función genérica creada...", MssgGral = "Por favor espere..." });
+                HtmlDocument previousDocument = HideWebBrowser.Document;
                 HideWebBrowser.Document.InvokeScript("FirmaGenerica");
+                WaitForSubmittedPage(previousDocument);
 
                 if (callback != null) callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWLOADING", MssgDet = "Verificamos si marca error con la FIEL Revocada después de intentar iniciar sesión con e.Firma...", MssgGral = "Por favor espere..." });
                 var divError = HideWebBrowser.Document.GetElementById("divError");
