@@ -129,8 +129,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
 
                         break;
                     case "ANDC": //Procesos de conciliación
-                        LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP.xERP120010 FormERP120010 = new Satelites.AuditaNETWinForms.Forms.ERP.xERP120010();
-                        FormERP120010.ShowDialog();
+                        using (LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP.xERP120010 FormERP120010 = new Satelites.AuditaNETWinForms.Forms.ERP.xERP120010())
+                            FormERP120010.ShowDialog();
                         break;
                     case "ANDD":
                         if (ParameterList != null && ParameterList.Count > 0)
@@ -219,11 +219,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
 
                 LORVAVEX.MINETRA.WinForms.eBook.CLS_Report reportHandler = new LORVAVEX.MINETRA.WinForms.eBook.CLS_Report();
                 reportHandler.connectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString;
-                reportHandler.PerformReport(reportInfo.Id, _params, 0);
-
-                // The QR row is removed only after PerformReport returns. If the report throws,
-                // the catch is reached first and the row stays in place.
-                qrBAL.DeleteQRCode(codeqr, comprobanteIds);
+                try
+                {
+                    reportHandler.PerformReport(reportInfo.Id, _params, 0);
+                }
+                finally
+                {
+                    // The QR row is removed once PerformReport finishes, whether or not it throws.
+                    qrBAL.DeleteQRCode(codeqr, comprobanteIds);
+                }
             }
             catch (Exception ex)
             {
@@ -278,24 +282,30 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                 LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo reportInfoEnc = reportBALEnc.GetReport(reportEncId);
                 List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo> reportQuestionsEnc = reportBALEnc.GetReportVariables(reportEncId);
 
-                LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013 frmquestionEnc = new LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013();
-                frmquestionEnc.ReportQuestions = reportQuestionsEnc;
-                frmquestionEnc.ShowDialog();
+                System.Data.DataTable ds;
+                using (LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013 frmquestionEnc = new LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013())
+                {
+                    frmquestionEnc.ReportQuestions = reportQuestionsEnc;
+                    frmquestionEnc.ShowDialog();
 
-                // The header answers are read after the dialog closes, whatever button was used to
-                // close it.
-                System.Data.DataTable ds = reportBALEnc.GetReportTableFromStoredProcedure(reportInfoEnc, frmquestionEnc.GetAnswers());
+                    // The header answers are read after the dialog closes, whatever button was used to
+                    // close it.
+                    ds = reportBALEnc.GetReportTableFromStoredProcedure(reportInfoEnc, frmquestionEnc.GetAnswers());
+                }
 
 
                 LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL reportBALDet = new CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL();
                 LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportInfo reportInfoDet = reportBALDet.GetReport(reportDetId);
                 List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_ReportQuestionInfo> reportQuestionsDet = reportBALDet.GetReportVariables(reportDetId);
 
-                LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013 frmquestionDet = new LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013();
-                frmquestionDet.ReportQuestions = reportQuestionsDet;
-                frmquestionDet.ShowDialog();
+                System.Data.DataTable detail;
+                using (LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013 frmquestionDet = new LORVAVEX.MINETRA.WinForms.eBook.Forms.xEBR230013())
+                {
+                    frmquestionDet.ReportQuestions = reportQuestionsDet;
+                    frmquestionDet.ShowDialog();
 
-                System.Data.DataTable detail = reportBALDet.GetReportTableFromStoredProcedure(reportInfoDet, frmquestionDet.GetAnswers());
+                    detail = reportBALDet.GetReportTableFromStoredProcedure(reportInfoDet, frmquestionDet.GetAnswers());
+                }
 
                 string fileName = LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.AskForExcelFileNameToSave();
 
@@ -316,9 +326,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
             if (_params != null && _params.Count > 0)
                 int.TryParse(_params[0], out ejercicio);
 
-            LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT.xANC130010 FormANC130010 = new Satelites.AuditaNET.WinForms.Forms.VisoresSAT.xANC130010();
-            FormANC130010.EjercicioMinYear = ejercicio;
-            FormANC130010.ShowDialog();
+            using (LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT.xANC130010 FormANC130010 = new Satelites.AuditaNET.WinForms.Forms.VisoresSAT.xANC130010())
+            {
+                FormANC130010.EjercicioMinYear = ejercicio;
+                FormANC130010.ShowDialog();
+            }
         }
 
         public void PerformOpenElementMinetra(List<string> _params)
@@ -352,9 +364,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                 {
                     if (valores[cont] == "|")
                     {
-                        // A "|" with no tokens before it leaves prm null here, and Trim then
-                        // throws, which the catch below shows as an error message.
-                        prmq.Add(prm.Trim());
+                        // A "|" with no tokens before it leaves prm null here, and it is added
+                        // as an empty value.
+                        prmq.Add((prm ?? string.Empty).Trim());
                         prm = null;
                     }
                     else
