@@ -123,9 +123,11 @@ public sealed class BlackListSummaryForm : eBookGeneralRibbonForm
         // The dialog's table is stored before the confirmation check, so even a cancelled
         // selection replaces the previous one held here.
         _dtResultado = oSeleccion.SelectionTable;
+        bool seleccionConfirmada = oSeleccion.SelectionConfirmed;
+        oSeleccion.Dispose();
 
         // On cancel only a message is shown, and the grid keeps its current data.
-        if (!oSeleccion.SelectionConfirmed)
+        if (!seleccionConfirmada)
         {
             MessageBox.Show(LocalizedText.GetString(966353025), LocalizedText.GetString(966353079), MessageBoxButtons.OK);
             return;
