@@ -164,6 +164,8 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
 
     public void SetArticleType(CLS_Enums_Info.ArticleType value)
     {
+        if (value != articleType)
+            lastHistoryId = 0;
         articleType = value;
     }
 
@@ -295,6 +297,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
         }
 
         isVerifying = true;
+        lastHistoryId = 0;
         generalGridControl.DataSource = null;
         verifyBarButtonItem.Enabled = false;
         // Both stored tables are emptied, so acknowledgement or status changes before the new
@@ -348,8 +351,10 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
             // running 0, 1, 2, ... in the order Enum.GetNames lists them. Enum.GetNames lists
             // names by value, so a gap or non-zero start in the enum would pick the wrong origin.
             SetOriginType((CLS_Enums_Info.OriginType)selector.ComboBoxEdit.SelectedIndex);
+            selector.Dispose();
             return true;
         }
+        selector.Dispose();
         return false;
     }
 
@@ -357,7 +362,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
     {
         foreach (GridColumn column in generalGridView.Columns)
         {
-            if (column.FieldName == LocalizedText.a(966341572))
+            if (column.FieldName == LocalizedText.a(966341572) && column.ColumnEdit == null)
             {
                 // The cast needs the editor name passed to Add to create a
                 // RepositoryItemCheckEdit. Any other editor type throws InvalidCastException,
@@ -625,18 +630,22 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
                 generalSummary.FieldName = LocalizedText.a(966341242);
                 generalSummary.SummaryType = SummaryItemType.Count;
                 generalSummary.DisplayFormat = LocalizedText.a(966341184);
+                generalGridView.Columns[LocalizedText.a(966341242)].Summary.Clear();
                 generalGridView.Columns[LocalizedText.a(966341242)].Summary.Add(generalSummary);
 
                 GridColumnSummaryItem individualSummary = new GridColumnSummaryItem();
                 individualSummary.FieldName = LocalizedText.a(966341242);
                 individualSummary.SummaryType = SummaryItemType.Count;
                 individualSummary.DisplayFormat = LocalizedText.a(966341184);
+                individualGridView.Columns[LocalizedText.a(966341242)].Summary.Clear();
                 individualGridView.Columns[LocalizedText.a(966341242)].Summary.Add(individualSummary);
 
                 GridGroupSummaryItem groupSummary = new GridGroupSummaryItem();
                 groupSummary.FieldName = LocalizedText.a(966341242);
                 groupSummary.SummaryType = SummaryItemType.Count;
                 groupSummary.DisplayFormat = LocalizedText.a(966341211);
+                generalGridView.GroupSummary.Clear();
+                individualGridView.GroupSummary.Clear();
                 generalGridView.GroupSummary.Add(groupSummary);
                 individualGridView.GroupSummary.Add(groupSummary);
             }
@@ -737,7 +746,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
 
         // Zero means there is no stored history for this article type and tab style. The send is
         // refused then, even if lastHistoryId is set. If one exists, a positive lastHistoryId from
-        // the latest run wins: a stored 41 with a reported 45 sends 45.
+        // the latest run of the same tab style wins: a stored 41 with a reported 45 sends 45.
         int historyId = GetLastHistoryId(style);
         if (historyId == 0)
         {
@@ -745,7 +754,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
             bEnableEvents = true;
             return;
         }
-        if (lastHistoryId > 0)
+        if (lastHistoryId > 0 && GetGeneralOrIndividual() == style)
             historyId = lastHistoryId;
 
         if (MessageBox.Show(LocalizedText.a(966353386), LocalizedText.a(966353318), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
@@ -754,6 +763,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
             settingsForm.ShowDialog();
             string email = settingsForm.emailEdit.Text;
             string confirmation = settingsForm.confirmEdit.Text;
+            settingsForm.Dispose();
             // AutoSend is switched off only for this explicit send and put back right after.
             // bEnableEvents stays false after sending and is restored by the callback, as after a
             // verification.
