@@ -59,7 +59,6 @@ public class CsvDownloadForm : eBookGeneralRibbonForm
         this.FLoadingControl = new CTRL_LoadingSplash(this, CTRL_LoadingSplash.eLoadingType.Panel, DevExpress.Utils.HorzAlignment.Default);
         this.CLS_BackgroundCall.GralCallBack += new EventHandler<LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponse>(this.OnCLS_BackgroundCallBack);
         this.CLS_BackgroundCall.RunMethod(new Thread(SearchBlackLists));
-        this.CLS_BackgroundCall.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "RESULT" });
     }
 
     /// <summary>
@@ -162,9 +161,16 @@ public class CsvDownloadForm : eBookGeneralRibbonForm
                 continue;
             }
 
-            WebClient VWebClient = new WebClient();
-            // DownloadFile blocks this worker thread and overwrites a file with the same name.
-            VWebClient.DownloadFile(new Uri(VAddress ?? string.Empty), VFilePath ?? string.Empty);
+            try
+            {
+                WebClient VWebClient = new WebClient();
+                // DownloadFile blocks this worker thread and overwrites a file with the same name.
+                VWebClient.DownloadFile(new Uri(VAddress ?? string.Empty), VFilePath ?? string.Empty);
+            }
+            catch (Exception ErVException)
+            {
+                this.CLS_BackgroundCall.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR_MESSAGE", StrValue = ErVException.Message });
+            }
         }
 
         // Cleared so the next download starts with no rows checked.
