@@ -173,12 +173,12 @@ public sealed class DigitizerForm : eBookGeneralRibbonForm
                 // The row must be a DataRowView. Its ID column is read as text and parsed, so an
                 // empty or non-numeric value throws.
                 new Funciones().OpenDocumentFile(Convert.ToInt32((rowSelector.GetSelectedRow(0) as DataRowView)[LocalizedText.a(966359764)].ToString()));
-            } else {
+            } else if (rowSelector == null || rowSelector.SelectedCount != 0) {
                 MessageBox.Show(LocalizedText.a(966359718), LocalizedText.a(966359813));
             }
         }
         catch (Exception ex) {
-            throw new Exception(ex.Message);
+            MessageBox.Show(ex.Message);
         }
         finally {
             Cursor = Cursors.Default;
