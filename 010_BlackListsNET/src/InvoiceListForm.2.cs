@@ -197,7 +197,7 @@ partial class InvoiceListForm
         // 
         this.barButtonItem1.Caption = "More Info";
         this.barButtonItem1.Id = 14;
-        this.barButtonItem1.ImageOptions.LargeImageIndex = 13;
+        this.barButtonItem1.ImageOptions.LargeImageIndex = 14;
         this.barButtonItem1.Name = "barButtonItem1";
         this.barButtonItem1.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.Large;
         this.barButtonItem1.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.Btn_More_Invoice_Info_ItemClick);
@@ -206,7 +206,7 @@ partial class InvoiceListForm
         // 
         this.btn_Export.Caption = "Export";
         this.btn_Export.Id = 13;
-        this.btn_Export.ImageOptions.LargeImageIndex = 14;
+        this.btn_Export.ImageOptions.LargeImageIndex = 13;
         this.btn_Export.Name = "btn_Export";
         this.btn_Export.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.Large;
         this.btn_Export.ItemClick += new DevExpress.XtraBars.ItemClickEventHandler(this.btn_Export_ItemClick);
