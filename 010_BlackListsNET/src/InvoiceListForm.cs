@@ -193,6 +193,10 @@ public sealed partial class InvoiceListForm : LORVAVEX.MINETRA.WinForms.eBookGen
                         string FileName = saveFileDialog.FileName;
                         DownLoadPath = Path.GetDirectoryName(FileName);
                     }
+                    else
+                    {
+                        return;
+                    }
 
                     // Set before the call so that every step StartDownloadXML reports already sees
                     // the flag.
@@ -274,6 +278,10 @@ public sealed partial class InvoiceListForm : LORVAVEX.MINETRA.WinForms.eBookGen
                     {
                         string FileName = saveFileDialog.FileName;
                         DownLoadPath = Path.GetDirectoryName(FileName);
+                    }
+                    else
+                    {
+                        return;
                     }
 
                     m_Download_PDF_Secuence = true;
