@@ -196,7 +196,7 @@ public sealed class InvoiceListForm2
                     // value throws, and the catch shows that message.
                     selectedNum = Convert.ToInt32((selectedRow as DataRowView)["Id"].ToString());
 
-                    XmlPreviewForm cdshrepo = new XmlPreviewForm();
+                    using (XmlPreviewForm cdshrepo = new XmlPreviewForm()) {
                     // A separate instance with no callback attached, so this lookup reports no
                     // progress to the splash.
                     ComprobantesBAL cbl = new ComprobantesBAL();
@@ -204,6 +204,7 @@ public sealed class InvoiceListForm2
                     result = cbl.GetResult(selectedNum, GetModule());
                     cdshrepo.SetResultInfo(result);
                     cdshrepo.ShowDialog();
+                    }
 
                 } else {
                     MessageBox.Show("Solo se permite seleccionar un pago", "LORVAVEX", MessageBoxButtons.OK, MessageBoxIcon.Information);
@@ -240,6 +241,8 @@ public sealed class InvoiceListForm2
                     saveFileDialog.FileName = "Archivos PDF (*.pdf)";
                     if (saveFileDialog.ShowDialog() == DialogResult.OK) {
                         path = Path.GetDirectoryName(saveFileDialog.FileName);
+                    } else {
+                        return;
                     }
                     // Set before the task starts so the TASK_STARTING step disables this button
                     // and the ending steps re-enable it.
@@ -283,6 +286,8 @@ public sealed class InvoiceListForm2
                     saveFileDialog.FileName = "Archivos PDF (*.pdf)";
                     if (saveFileDialog.ShowDialog() == DialogResult.OK) {
                         path = Path.GetDirectoryName(saveFileDialog.FileName);
+                    } else {
+                        return;
                     }
                     // The flag is set before the task starts because TASK_STARTING reads it to
                     // decide which button to disable, and COMPLETE or an exception step reads it
