@@ -199,6 +199,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET
             {
                 fileButtonEdit.Text = dialog.FileName;
             }
+            dialog.Dispose();
         }
 
         private void CancelButton_Click(object sender, System.EventArgs e)
