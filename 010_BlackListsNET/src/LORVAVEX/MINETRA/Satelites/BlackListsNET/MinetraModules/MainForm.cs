@@ -99,8 +99,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.MinetraModules
                 // of Load waits until it is closed.
                 if (info1 == null)
                 {
-                    ConfigurationForm myForm = new ConfigurationForm();
-                    myForm.ShowDialog();
+                    using (ConfigurationForm myForm = new ConfigurationForm())
+                    {
+                        myForm.ShowDialog();
+                    }
                     return;
                 }
                 else
@@ -109,8 +111,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.MinetraModules
                     // empty, the configuration dialog opens.
                     if ((string.IsNullOrEmpty(info1.DirDescargaCSV) || string.IsNullOrEmpty(info1.DirDescargaXML)))
                     {
-                        ConfigurationForm myForm = new ConfigurationForm();
-                        myForm.ShowDialog();
+                        using (ConfigurationForm myForm = new ConfigurationForm())
+                        {
+                            myForm.ShowDialog();
+                        }
                         return;
 
                     }
