@@ -131,6 +131,8 @@ public sealed class MainForm2 : eBookGeneralRibbonForm
 				configurationForm.ShowDialog();
 			}
 
+			configurationForm.Dispose();
+
 			// The splash and the handler must exist before StartForm, because callbacks raised
 			// during it use loadingSplash.
 			this.loadingSplash = new CTRL_LoadingSplash(this);
