@@ -157,7 +157,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                 break;
             case "Menu\\BlackListsNET\\AdmonClnts\\View":
                 {
-                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 0)
+                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 1)
                     {
                         this.VisualizarComprobante(this.m_ParameterList[0].ToString(), InvoicesModule.Client, this.m_ParameterList[1].ToString());
                     }
@@ -165,7 +165,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                 }
             case "Menu\\BlackListsNET\\AdmonProvs\\View":
                 {
-                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 0)
+                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 1)
                     {
                         this.VisualizarComprobante(this.m_ParameterList[0].ToString(), InvoicesModule.Invoices, this.m_ParameterList[1].ToString());
                     }
@@ -173,7 +173,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                 }
             case "Menu\\BlackListsNET\\AdmonClnts\\Download":
                 {
-                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 0)
+                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 1)
                     {
                         this.DownloadPDFInvoice(this.m_ParameterList[0].ToString(), InvoicesModule.Client, this.m_ParameterList[1].ToString());
                     }
@@ -181,7 +181,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                 }
             case "Menu\\BlackListsNET\\AdmonProvs\\Download":
                 {
-                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 0)
+                    if (this.m_ParameterList != null && this.m_ParameterList.Count > 1)
                     {
                         this.DownloadPDFInvoice(this.m_ParameterList[0].ToString(), InvoicesModule.Invoices, this.m_ParameterList[1].ToString());
                     }
@@ -218,7 +218,10 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
     private void ExecuteForm(System.Windows.Forms.Form lItem)
     {
         // Modal, so each option blocks until its form is closed.
-        lItem.ShowDialog();
+        using (lItem)
+        {
+            lItem.ShowDialog();
+        }
     }
 
     public void RunAssemblyBookStructure()
@@ -668,8 +671,8 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             // Subscribed before the structure step runs, so percentage events raised during it
             // reach OnProgressPercent.
             item.ProgressPercent += new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure.ProgressPercentEventHandler(this.OnProgressPercent);
-            this.WriteProgress(100);
             item.ExecuteAssemblyBookStructure();
+            this.WriteProgress(100);
         }
         catch (Exception ex)
         {
