@@ -70,9 +70,10 @@ internal static class Program
         }
         catch (Exception exp)
         {
-            // The exception is only shown, not rethrown, so the main form still starts.
+            // The exception is shown and the process ends, so the main form does not start.
             MessageBox.Show(string.Format(
                            "Ha ocurrido una excepción no controlada!\r\nExcepción en: {0}\r\nTipo: {1}", exp.TargetSite.Name, exp.Message));
+            Environment.Exit(0);
         }
     }
 }
