@@ -315,6 +315,7 @@ public sealed partial class ReportsForm : eBookGeneralRibbonForm
 
                 string mailTo = pform.emailEdit.Text;
                 string pathAttachment = pform.confirmEdit.Text;
+                pform.Dispose();
                 // The core object is shared by every action on this screen, so these three flags
                 // are set again before each call. They agree with the values in
                 // Getprocesoproceso_lorvavex.
@@ -383,9 +384,11 @@ public sealed partial class ReportsForm : eBookGeneralRibbonForm
         newFiltersDate.ShowDialog();
         // Reasignar siempre el valor
         this.dtTable = newFiltersDate.SelectionTable;
+        bool selectionConfirmed = newFiltersDate.SelectionConfirmed;
+        newFiltersDate.Dispose();
 
         // Si el valor es True, es porque hay Filtros de Fechas Válidas
-        if (newFiltersDate.SelectionConfirmed)
+        if (selectionConfirmed)
         {
             // Si hay resultados
             if (dtTable.Rows.Count > 0)
