@@ -355,7 +355,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 // The second argument sets the group position: this group is 0, the verification
                 // group is 1.
                 int Group_Consultas = objCls_RibbonConfiguration.RibbonAddGroup(RibbonPage, 0, "Catalogo Textos Disponibles", clsMinetraNames.eBook);
-                List<string> ButtonsT = new List<string>() { "Empresa", "Facturas" };
+                List<string> ButtonsT = new List<string>() { "Consulta 69", "Digitalizar artículo 69 escaneado" };
                 objCls_RibbonConfiguration.RibbonAddItems(Group_Consultas, ButtonsT, clsMinetraNames.eBook);
                 //Remueve los items que no estan visibles.
                 objCls_RibbonConfiguration.RibbonRemoveMissingItems(Group_Consultas, ButtonsT);
