@@ -764,7 +764,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 oQuestion = new CLS_ReportQuestionInfo();
                 oQuestion2 = new CLS_ReportQuestionInfo();
 
-                oQuestion.FilterName = "{CXC_FACTURA.TIPO} >=\"";
+                oQuestion.FilterName = "{CXC_FACTURA.FECHA} >=\"";
                 oQuestion.FilterPrompt = "Del";
                 // The field type string is derived from the Date filter enum rather than written
                 // as a literal, so it follows whatever text that enum maps to.
@@ -774,7 +774,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 oQuestion.Obligatorio = true;
                 oQuestionList.Add(oQuestion);
 
-                oQuestion2.FilterName = "{Reporte.ReportName} IN [\"";
+                oQuestion2.FilterName = "AND {CXC_FACTURA.FECHA} <=\"";
                 oQuestion2.FilterPrompt = "Al";
                 oQuestion2.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion2.CompareOperator = "";
@@ -980,7 +980,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 CLS_ReportBAL oReportBAL;
                 string reportName;
                 oReportBAL = new CLS_ReportBAL();
-                reportName = ReportNamePag_Guardata;
+                reportName = ReportNameDetPag_Guardata;
                 oReportInfo = oReportBAL.GetReport(reportName);
                 if ((oReportInfo == null) || (oReportInfo.Id <= 0))
                     oReportInfo = new CLS_ReportInfo();
@@ -1036,7 +1036,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 CLS_ReportBAL oReportBAL;
                 string reportName;
                 oReportBAL = new CLS_ReportBAL();
-                reportName = ReportNamePag_AuditaNET;
+                reportName = ReportNameDetPag_AuditaNET;
                 oReportInfo = oReportBAL.GetReport(reportName);
                 if ((oReportInfo == null) || (oReportInfo.Id <= 0))
                     oReportInfo = new CLS_ReportInfo();
@@ -1134,21 +1134,21 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
 
             oQuestion4.FilterName = "AND {RPAD_ARTICULO.ACTIVO}=\"";
             oQuestion4.FilterPrompt = "Activo";
-            oQuestion4.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
+            oQuestion4.FieldType = "String";
             oQuestion4.CompareOperator = "";
             oQuestion4.Obligatorio = true;
             oQuestionList.Add(oQuestion4);
 
             oQuestion5.FilterName = "AND {cxc_factura_detalle.idarticulo}=\"";
             oQuestion5.FilterPrompt = "Concepto";
-            oQuestion5.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
+            oQuestion5.FieldType = "String";
             oQuestion5.CompareOperator = "";
             oQuestion5.Obligatorio = true;
             oQuestionList.Add(oQuestion5);
 
             oQuestion6.FilterName = "AND {RCTE_DIVISION.RCTE_DIVISION_ID}=\"";
             oQuestion6.FilterPrompt = "División";
-            oQuestion6.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
+            oQuestion6.FieldType = "String";
             oQuestion6.CompareOperator = "";
             oQuestion6.Obligatorio = true;
             oQuestionList.Add(oQuestion6);
