@@ -199,8 +199,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
             this.callback.FireEvent(new CLS_BackgroundResponseInfo()
             {
                 StepCustom = "StopByError_Stop_LN",
-                MssgGral = string.Concat(this.ErrorList),
+                MssgGral = string.Join(Environment.NewLine, this.ErrorList),
             });
+
+            this.ErrorList.Clear();
         }
 
         #region Web Services
@@ -607,12 +609,16 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
 
                     CLS_QRCodeBAL cLS_QRCodeBAL = new CLS_QRCodeBAL();
                     CLS_ResultInfo _comprobante = new CLS_ResultInfo();
-                    _comprobante = this.GetResult(_id, Module);
-                    string SelloSAT = this.GetSelloSAT(_id, Module);
-
-                    if (_comprobante != null)
+                    foreach (string _qrId in txt.Split('|'))
                     {
-                        cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                        int _idQR = Convert.ToInt32(_qrId);
+                        _comprobante = this.GetResult(_idQR, Module);
+                        string SelloSAT = this.GetSelloSAT(_idQR, Module);
+
+                        if (_comprobante != null)
+                        {
+                            cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                        }
                     }
 
                     int ITEM_ID = result.Id;
@@ -680,6 +686,11 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                         CLS_QRCodeBAL cLS_QRCodeBAL = new CLS_QRCodeBAL();
 
                         _comprobante = this.GetResult(_id, Module);
+                        if (_comprobante == null)
+                        {
+                            page++;
+                            continue;
+                        }
                         string SelloSAT = this.GetSelloSAT(_id, Module);
 
                         if (_comprobante != null)
@@ -957,6 +968,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     SplashScreenManager.Default.SetWaitFormDescription("ProcesandoPorFavorEspere_LN");
                 }
 
+                bool allSuccess = true;
                 for (int i = 0; i < Ids.Length; i++)
                 {
                     bool success = true;
@@ -965,16 +977,33 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     SplashScreenManager.Default.SetWaitFormDescription(string.Format("Registro{0}de{1}_LN", i, Ids.Length));
 
                     this.DownloadXML(ID, Module, savePath, ref success);
+                    if (!success)
+                    {
+                        allSuccess = false;
+                    }
                 }
 
                 if (SplashScreenManager.Default.IsSplashFormVisible)
                 {
                     SplashScreenManager.Default.CloseWaitForm();
                 }
-                MessageBox.Show("ArchivosDescargadosCorrectamente_LN", "TituloPorFavorEsperé_LN", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                if (allSuccess)
+                {
+                    MessageBox.Show("ArchivosDescargadosCorrectamente_LN", "TituloPorFavorEsperé_LN", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                }
+                else
+                {
+                    MessageBox.Show(string.Join(Environment.NewLine, this.ErrorList), "TituloPorFavorEsperé_LN", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                    this.ErrorList.Clear();
+                }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                if (SplashScreenManager.Default != null && SplashScreenManager.Default.IsSplashFormVisible)
+                {
+                    SplashScreenManager.Default.CloseWaitForm();
+                }
+                MessageBox.Show(ex.Message, "TituloPorFavorEsperé_LN", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -1052,12 +1081,18 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
                 }
                 CLS_Report report = new CLS_Report();
-                report.PerformReport(reportFact.Id, parameterArrayList, 0);
-
-                cLS_QRCodeBAL.DeleteQRCode(99, IdComprobante);
+                try
+                {
+                    report.PerformReport(reportFact.Id, parameterArrayList, 0);
+                }
+                finally
+                {
+                    cLS_QRCodeBAL.DeleteQRCode(99, IdComprobante);
+                }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message, "TituloPorFavorEsperé_LN", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -1099,7 +1134,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     SplashScreenManager.Default.SetWaitFormDescription("DescargandoPDFs_LN");
                 }
 
-                ReportDocument cryRptDoc = new ReportDocument();
+                ReportDocument cryRptDoc = null;
 
                 for (int i = 0; i < Ids.Length; i++)
                 {
@@ -1132,7 +1167,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                         cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
                     }
 
-                    string nameFile = string.Format("{0}_{1}", _comprobante.RFC, _comprobante.UUID);
+                    string nameFile = string.Format("{0}_{1}.pdf", _comprobante.RFC, _comprobante.UUID);
                     string PDF_SavePath = Path.Combine(savePath, nameFile);
                     string RptFilePath = objAccessCrystalReport.GetRPTFilePath(Path.Combine(Application.StartupPath, "Reports"), reportFact.Id);
 
@@ -1160,8 +1195,13 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
 
                 MessageBox.Show("ArchivosDescargadosCorrectamente_LN", "TituloPorFavorEsperé_LN", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                if (SplashScreenManager.Default != null && SplashScreenManager.Default.IsSplashFormVisible)
+                {
+                    SplashScreenManager.Default.CloseWaitForm();
+                }
+                MessageBox.Show(ex.Message, "TituloPorFavorEsperé_LN", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -1213,10 +1253,13 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     IconPath = funciones.GetResourceIcon_Path("KEYBOARD.ico");
                     if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
                     {
-                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
                         buttonInfo.IconPath = IconPath;
                     }
                     IdSaveButton = clsButton.Save(buttonInfo);
+                    if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
+                    {
+                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
+                    }
                 }
 
                 buttonInfo = new CLS_ButtonInfo();
@@ -1248,11 +1291,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     IconPath = funciones.GetResourceIcon_Path("STORAGE.ico");
                     if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
                     {
-                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
                         buttonInfo.IconPath = IconPath;
                     }
 
                     IdSaveButton = clsButton.Save(buttonInfo);
+                    if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
+                    {
+                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
+                    }
                 }
 
                 buttonInfo = new CLS_ButtonInfo();
@@ -1284,11 +1330,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     IconPath = funciones.GetResourceIcon_Path("SHARP.ico");
                     if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
                     {
-                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
                         buttonInfo.IconPath = IconPath;
                     }
 
                     IdSaveButton = clsButton.Save(buttonInfo);
+                    if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
+                    {
+                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
+                    }
                 }
 
                 buttonInfo = new CLS_ButtonInfo();
@@ -1320,11 +1369,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     IconPath = funciones.GetResourceIcon_Path("HARMONY.ico");
                     if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
                     {
-                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
                         buttonInfo.IconPath = IconPath;
                     }
 
                     IdSaveButton = clsButton.Save(buttonInfo);
+                    if (!string.IsNullOrEmpty(IconPath) && File.Exists(IconPath))
+                    {
+                        clsButton.UploadIconImageFile(IdSaveButton, IconPath, GLOBAL.gUsuario.Iniciales);
+                    }
                 }
 
                 return true;
