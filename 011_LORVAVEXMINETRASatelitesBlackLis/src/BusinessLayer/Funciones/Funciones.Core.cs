@@ -353,8 +353,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
 
             var oPrj = new CoreFoundation.Chk_Net.BusinessLayer.CLS_Project();
             Funciones _Funciones = new Funciones();
-            // A null project from ProjectPrincipal makes the property reads below throw.
+            // A null project from ProjectPrincipal is reported with the project id.
             CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo _Project = _Funciones.ProjectPrincipal(IdProject);
+            if (_Project == null)
+                throw new InvalidOperationException("No se pudo obtener el proyecto " + IdProject + ".");
 
             CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo DatabaseConnectionInfo = new CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo();
 
@@ -437,7 +439,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
                 DateTime dt = DateTime.Now;
                 // The name changes once per minute, so two calls for the same report within a
                 // minute write the same file.
-                string _Name = btnIcon + "-" + dt.ToString("dd-mm-yyyy-HH-mm") + ".png";
+                string _Name = btnIcon + "-" + dt.ToString("dd-MM-yyyy-HH-mm") + ".png";
                 string pathString = Path.Combine(_Path, _Name);
                 if (!System.IO.Directory.Exists(_Path))
                     System.IO.Directory.CreateDirectory(_Path);
@@ -762,6 +764,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
                                 ,"Open File"
                                 , MessageBoxButtons.OK
                                 , MessageBoxIcon.Warning);
+            }
+            finally
+            {
+                _Process.Dispose();
             }
         }
         #endregion
