@@ -411,6 +411,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                 NumeroPaso = "1.0";
                 DescripcionPaso = "Obteniendo ClientOrSupplier.";
                 _result = true;
+                HasError = false;
+                ErrorList = new List<string>();
 
                 //1.- Obtener información de catalago en Lorvavex -> ClientOrSupplier, CLS_BookBAL
                 List<object> objListClientOrSuplier = new List<object>();
@@ -465,9 +467,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
             }
             catch (Exception ex)
             {
-                // This also covers exceptions thrown without AddError. Nothing in this class sets
-                // HasError back to false, so after one failure every later run on the same
-                // instance ends through StopByError.
+                // This also covers exceptions thrown without AddError. HasError and ErrorList are
+                // cleared at the start of each run.
                 HasError = true;
             }
             finally
@@ -559,6 +560,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                 NumeroPaso = "1.0";
                 DescripcionPaso = "Eliminar";
                 _result = true;
+                HasError = false;
+                ErrorList = new List<string>();
                 callback.FireEvent(new CLS_BackgroundResponseInfo()
                 {
                     StepCustom = "FormMssgEvent",
@@ -601,6 +604,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
             }
             catch (Exception ex)
             {
+                if (!HasError)
+                    AddError(string.Format("DeleteDocument() : {0}", ex.Message));
                 HasError = true;
             }
             finally
