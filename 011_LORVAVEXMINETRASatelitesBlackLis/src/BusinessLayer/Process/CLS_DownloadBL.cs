@@ -159,7 +159,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                         // Server0 queries for step, name, status and stop are answered by
                         // S0Client_OnResquest.
                         S0Client.OnResquest += S0Client_OnResquest;
-                        S0Client.Connect("127.0.0.1", 3578, 1000);
+                        S0Client.Connect(this.LorvavexProcess.SERVER0IP, this.LorvavexProcess.SERVER0PORT, 1000);
                     }
                 }
             }
@@ -373,7 +373,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                 string zip = DownloadZip(ref result);
 
                 // Each step records its own message with AddError before reporting false. The bare
-                // exception only jumps to the finally block, and the catch below adds no text.
+                // exception only jumps to the finally block, and the catch below adds its message
+                // only when no step recorded one.
                 if (!result) throw new Exception();
 
                 DescripcionPaso = "Descargando layout de articulo 69...";
@@ -484,17 +485,25 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
             }
             catch (Exception ex)
             {
+                if (!HasError) AddError(ex.Message);
                 HasError = true;
             }
             finally
             {
                 // CloseBitacora must run before SendMail, because SendMail reads the log back by
                 // id and mails the status and detail rows that CloseBitacora has just saved.
-                CloseBitacora();
-                // A mail failure calls AddError after the log is already saved. HasError is then
-                // true, so the run ends through StopByError while the saved log keeps the status
-                // it was written with.
-                SendMail();
+                try
+                {
+                    CloseBitacora();
+                    // A mail failure calls AddError after the log is already saved. HasError is then
+                    // true, so the run ends through StopByError while the saved log keeps the status
+                    // it was written with.
+                    SendMail();
+                }
+                catch (Exception exLog)
+                {
+                    AddError(string.Format("No fue posible cerrar la bitacora. {0}.", exLog.Message));
+                }
                 if (HasError)
                 {
                     StopByError();
@@ -703,8 +712,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                         // this check and put back afterwards. Any other code reading the global
                         // during this window sees the project connection.
                         LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = _ConnectString;
-                        _Libreria.VerificarCamposLN(_DALDownload.GetBookStructure69("Articulo69", _ConnectString), "Articulo69", _ConnectString);
-                        LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = _ConnectStringS0;
+                        try
+                        {
+                            _Libreria.VerificarCamposLN(_DALDownload.GetBookStructure69("Articulo69", _ConnectString), "Articulo69", _ConnectString);
+                        }
+                        finally
+                        {
+                            LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = _ConnectStringS0;
+                        }
                     }
                     else
                     {
@@ -721,8 +736,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                         string _ConnectStringS0 = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
                         string _ConnectString = _CNCustomFunction.NewConnectionString(ConfigLNInfo.IdProject);
                         LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = _ConnectString;
-                        _Libreria.VerificarCamposLN(_DALDownload.GetBookStructure69B("Articulo69", _ConnectString), "Articulo69", _ConnectString);
-                        LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = _ConnectStringS0;
+                        try
+                        {
+                            _Libreria.VerificarCamposLN(_DALDownload.GetBookStructure69B("Articulo69", _ConnectString), "Articulo69", _ConnectString);
+                        }
+                        finally
+                        {
+                            LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = _ConnectStringS0;
+                        }
                     }
                     else
                     {
@@ -932,8 +953,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
         {
             try
             {
-                WebClient webClient = new WebClient();
-                webClient.DownloadFile(new Uri(URL), Path);
+                using (WebClient webClient = new WebClient())
+                {
+                    webClient.DownloadFile(new Uri(URL), Path);
+                }
             }
             catch (Exception ex)
             {
@@ -1002,10 +1025,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                 // A null summary table throws here and the step reports false.
                 foreach (DataRow _dr in _ValidResult.Rows)
                 {
-                    // LIKE with '%' on both sides matches substrings, so an Articulo of "69" also
-                    // matches local rows whose Articulo contains "69", such as "69B". Only the
-                    // first match is used below.
-                    DataRow[] _R = D_VALID69.Select("Articulo LIKE '%" + _dr["Articulo"].ToString() + "%' AND Tipo LIKE '%" + _dr["Tipo"].ToString() + "%'");
+                    // Articulo is matched exactly, so an Articulo of "69" does not match "69B"
+                    // rows. Tipo uses LIKE with '%' on both sides. Only the first match is used
+                    // below.
+                    DataRow[] _R = D_VALID69.Select("Articulo = '" + _dr["Articulo"].ToString() + "' AND Tipo LIKE '%" + _dr["Tipo"].ToString() + "%'");
 
                     // Web-service rows with no local match are left out of D_RESULTIMPORT entirely
                     // rather than added with zero local totals.
@@ -1064,12 +1087,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                 int _lastIB = _bal.GetIdLastBitacora();
                 CLS_BitacoraControl_LN_Info _beLocal = _bal.GetEntityObject(_lastIB);
                 BuildTableVsResult(_ValidSummary, _ValidResult, _beLocal);
-                // Errors in this method are swallowed. A failed comparison neither adds to
-                // ErrorList nor stops the run.
+                // A failed comparison is reported to the host but neither adds to ErrorList nor
+                // stops the run.
                 callback.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "CLOSESLEEP" });
             }
             catch (Exception ex)
             {
+                callback.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "CLOSESLEEP" });
+                callback.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgGral = string.Format("No fue posible obtener el resultado del webservice. {0}.", ex.Message) });
             }
         }
 
@@ -1115,8 +1140,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
 
                 _row = D_VS.NewRow();
                 _row["Concepto"] = "Fecha doc. 69";
-                _row["Actual"] = _ValidSummary.Rows[0]["FHA_CAMBIO_SAT69"].ToString();
-                _row["Anterior"] = _beLocal != null ? _beLocal.FHA_CAMBIO_SAT_69.ToString() : string.Empty;
+                _row["Actual"] = _ValidSummary.Rows[0]["FHA_CAMBIO_DOC69"].ToString();
+                _row["Anterior"] = _beLocal != null ? _beLocal.FHA_CAMBIO_DOC_69.ToString() : string.Empty;
                 _row["Igual"] = _row["Actual"].ToString() == _row["Anterior"].ToString();
                 this.D_VS.Rows.Add(_row);
 
@@ -1220,7 +1245,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
                 // The mail is built from the log as read back from the database, not from the
                 // in-memory BitacoraInfo.
                 CLS_BitacoraControl_LN_Info bit = _bal.GetEntityObject(IdBitacora);
-                if (this.BitacoraInfo == null)
+                if (bit == null)
                     throw new Exception("No fue posible localizar la informacion en el WebService");
 
                 ValidateRFCNASA.ValidacionWebService _ws = new ValidateRFCNASA.ValidacionWebService();
