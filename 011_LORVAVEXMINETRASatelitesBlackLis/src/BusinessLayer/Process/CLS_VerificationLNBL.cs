@@ -130,6 +130,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
         {
             ////Seteamos la configuración del proceso
             SetProcess(_LorvavexProcess, IDProcess);
+            IDProcess_SZ = IDProcess;
 
             ////Configuramos el thread
             SetThread();
@@ -2561,13 +2562,13 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
 
             CLS_VerificationBAL VerificationBAL = new CLS_VerificationBAL();
             SqlConnection Connection = new SqlConnection(ConnectionString);
-            Connection.Open();
             this.NumeroPaso = "1";
             this.DescripcionPaso = "Guardamos en la bitácora";
             // The log entry is created before the try with id 0 and no table, so the finally block
             // can report BitacoraId even when a later step fails. The same id is updated with the
             // result table at the end.
             this.BitacoraId = VerificationBAL.GuardarBitacoraVerificacion(0, string.Empty, "769", CLS_Enums_Info.ArticleType.Articulo69, null, 0, null);
+            Connection.Open();
             try
             {
                 this.NumeroPaso = "$";
@@ -2703,10 +2704,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
 
             CLS_VerificationBAL VerificationBAL = new CLS_VerificationBAL();
             SqlConnection Connection = new SqlConnection(ConnectionString);
-            Connection.Open();
             this.NumeroPaso = "1";
             this.DescripcionPaso = "Guardamos en la bitácora";
             this.BitacoraId = VerificationBAL.GuardarBitacoraVerificacion(0, string.Empty, "769", CLS_Enums_Info.ArticleType.Articulo69, null, 0, null);
+            Connection.Open();
             try
             {
                 DataTable dt1 = new DataTable();
@@ -2941,10 +2942,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
 
             CLS_VerificationBAL VerificationBAL = new CLS_VerificationBAL();
             SqlConnection Connection = new SqlConnection(ConnectionString);
-            Connection.Open();
             this.NumeroPaso = "1";
             this.DescripcionPaso = "Guardamos en la bitácora";
             this.BitacoraId = VerificationBAL.GuardarBitacoraVerificacion(0, string.Empty, "769", CLS_Enums_Info.ArticleType.Articulo69B, null, 0, null);
+            Connection.Open();
             try
             {
                 string a2 = string.Empty;
@@ -3076,10 +3077,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
 
             CLS_VerificationBAL VerificationBAL = new CLS_VerificationBAL();
             SqlConnection Connection = new SqlConnection(ConnectionString);
-            Connection.Open();
             this.NumeroPaso = "1";
             this.DescripcionPaso = "Guardamos en la bitácora";
             this.BitacoraId = VerificationBAL.GuardarBitacoraVerificacion(0, string.Empty, "769", CLS_Enums_Info.ArticleType.Articulo69B, null, 0, null);
+            Connection.Open();
             try
             {
                 DataTable dt1 = new DataTable();
