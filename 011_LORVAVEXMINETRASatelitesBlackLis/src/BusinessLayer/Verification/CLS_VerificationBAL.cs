@@ -390,9 +390,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 							// isFinished stays true until a call succeeds, and the loop runs while
 							// it is true. Each failure costs one of five attempts and a 5-second
 							// pause, so a service that always fails adds about 25 seconds of
-							// waiting. After the fifth failure the loop ends without an exception,
-							// and dtNewClients keeps the empty table created at the top of the
-							// method.
+							// waiting. After the fifth failure the last error is rethrown, and the
+							// run goes through the catch at the end of the method.
 							var isFinished = true;
 							var maximumAttempts = 5;
 							// The table name becomes the element name in the XML sent to the
@@ -418,6 +417,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 								{
 									--maximumAttempts;
 									Thread.Sleep(5000);
+									if (maximumAttempts == 0) throw;
 								}
 							}
 
@@ -578,6 +578,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						{
 							--maximumAttempts;
 							Thread.Sleep(5000);
+							if (maximumAttempts == 0) throw;
 						}
 					}
 
@@ -729,6 +730,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 								{
 									--maximumAttempts;
 									Thread.Sleep(5000);
+									if (maximumAttempts == 0) throw;
 								}
 							}
 		
@@ -743,11 +745,11 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						{
 							DataTable dtTotales = GetTotalInvoices(Connection, Origen, InvoiceModule);
 
-							this.GuardarBitacoraVerificacion(intRFCTotal, Mensaje, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69, null, IdB, dtTotales);
+							this.GuardarBitacoraVerificacion(intRFCTotal, Mensaje, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69B, null, IdB, dtTotales);
 						}
 						else
 						{
-							this.GuardarBitacoraVerificacion(intRFCTotal, Mensaje, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69, null, IdB, null);
+							this.GuardarBitacoraVerificacion(intRFCTotal, Mensaje, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69B, null, IdB, null);
 						}
 					}
 				}
@@ -761,7 +763,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 					connectionProject.Close();
 				}
 				
-				this.GuardarBitacoraVerificacion(intRFCTotal, TempError.Message, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69, null, IdB, null);
+				this.GuardarBitacoraVerificacion(intRFCTotal, TempError.Message, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69B, null, IdB, null);
 				throw new Exception("Error al momento de realizar el proceso de verificación artículo 69, ex: " + TempError.Message);
 			}
 		}
@@ -870,6 +872,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						{
 							--maximumAttempts;
 							Thread.Sleep(5000);
+							if (maximumAttempts == 0) throw;
 						}
 						
 					}
@@ -904,7 +907,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 					connectionProject.Close();
 				}
 				
-				this.GuardarBitacoraVerificacion(intRFC, TempError.Message, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69, null, IdB, null);
+				this.GuardarBitacoraVerificacion(intRFC, TempError.Message, CLS_EntityObject_Globals.bArticulo69, CLS_Enums_Info.ArticleType.Articulo69B, null, IdB, null);
 				throw new Exception("Error al momento de realizar la verificacion general del article69 B, ex:" + TempError.Message);
 			}
 		}
@@ -950,7 +953,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 
                     // Any failure while writing the XML copy is ignored. The file goes to the
                     // startup folder under AcuseReportVerificacion, in a subfolder named after
-                    // Acuse, and only the AcuseReportVerificacion folder is created here.
+                    // Acuse, and both folders are created here when missing.
                     try
                     {
 						if (!Directory.Exists(ReportPath))
@@ -960,6 +963,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						
 						if (Directory.Exists(ReportPath))
                         {
+                            Directory.CreateDirectory(ReportPath + @"\" + Acuse);
                             AcuseRegistro.WriteXml(ReportPath + @"\" + Acuse + @"\_diskColumn.xml");
                         }
                     }
@@ -1089,6 +1093,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
                                             else if (column.DataType == System.Type.GetType("System.Boolean"))
                                             {
                                                 row[column.ColumnName] = false;
+                                            }
+                                            else if (column.DataType.IsValueType)
+                                            {
+                                                row[column.ColumnName] = Activator.CreateInstance(column.DataType);
                                             }
                                             else
                                             {
