@@ -661,7 +661,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 {
                     // Deletion is soft: NUM_DOC is negated, and every read in this class keeps
                     // only NUM_DOC > 0. Negating an already negative id would restore the row.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};", 
+                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1}; SELECT @@ROWCOUNT;", 
                         HeaderTableName, id), ConnectionString));
                 }
                 return int.MinValue;
@@ -1781,11 +1781,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 HeaderTableName = maestra.GetHeaderTableName(BookName);
                 if (!string.IsNullOrEmpty(HeaderTableName))
                 {
-                    // Origen is always reported as 'Clientes' here. The condition on the book's
-                    // NUM_DOC excludes list rows without an active book row, so ID is never the
-                    // isnull fallback of 0.
+                    // Origen is always reported as 'Clientes' here. A list row without an active
+                    // book row comes back with the isnull fallback ID 0.
                     importedRFCs = SqlHelper.ExecuteDatatable(string.Format("select isnull({0}.NUM_DOC,0) as ID, ln.RFC,ln.Nombre as RazonSocial, ln.Tipo,ln.InfoSATpresunto,ln.InfoDOFpresunto, ln.InfoDesvirtuaron, ln.InfoDefinitivo, ln.FhaSATpresunto as FechaSATPresunto, ln.FhaDOFpresunto as FechaDOFPresunto,"+
-                        "ln.FhaSATdesvirtuaron as FechaSATDesvirtuaron,ln.FhaDOFdesvirtuaron as FechaDOFDesvirtuaron, ln.FhaSATdefinitivos as FechaSATDefinitivo, ln.FhaDOFdefinitivos as FechaDOFDefinitivo, '' as EstatusInvestigacion, 'Clientes' as Origen, isnull(ln.Descargado, 0) as IsArticulo69 from ln69b as ln left join {0} on {0}.rfc = ln.rfc WHERE {0}.NUM_DOC > 0 AND ln.RFC in ({1});",
+                        "ln.FhaSATdesvirtuaron as FechaSATDesvirtuaron,ln.FhaDOFdesvirtuaron as FechaDOFDesvirtuaron, ln.FhaSATdefinitivos as FechaSATDefinitivo, ln.FhaDOFdefinitivos as FechaDOFDefinitivo, '' as EstatusInvestigacion, 'Clientes' as Origen, isnull(ln.Descargado, 0) as IsArticulo69 from ln69b as ln left join {0} on {0}.rfc = ln.rfc AND {0}.NUM_DOC > 0 WHERE ln.RFC in ({1});",
                         HeaderTableName, QuoteSqlList(RFCs)), ConnectionString);
                     // As in GetBoletinados, no rows means null is returned.
                     if (importedRFCs != null && importedRFCs.Rows.Count > 0)
@@ -1822,10 +1821,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 object result = SqlHelper.ExecuteScalar(string.Format("IF (EXISTS (SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES  WHERE TABLE_NAME = 'ln69b')) SELECT top 1 FHA_CAMBIO from ln69b where FHA_CAMBIO is not null ELSE SELECT ''"), ConnectionString);
                 if(result!= null && !string.IsNullOrEmpty(result.ToString()))
                 {
-                    // The stored FHA_CAMBIO is compared with today through the whole-day component
-                    // of the difference.
+                    // The date of the stored FHA_CAMBIO is compared with today's date.
                     DateTime date = Convert.ToDateTime(result);
-                    if ((DateTime.Today - date).Days==0)
+                    if ((DateTime.Today - date.Date).Days==0)
                     {
                         return true;
                     }
