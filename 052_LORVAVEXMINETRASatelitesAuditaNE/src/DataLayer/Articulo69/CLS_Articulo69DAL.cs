@@ -590,7 +590,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     // A delete is a soft delete: flipping NUM_DOC to negative hides the row from
                     // every query here, since they all filter on num_doc > 0.
                     return Convert.ToInt32(SqlHelper.ExecuteScalar(
-                    string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};", HeaderTableName, id), ConnectionString));
+                    string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1}; SELECT @@ROWCOUNT;", HeaderTableName, id), ConnectionString));
                 }
                 return int.MinValue; ;
             }
@@ -2257,22 +2257,24 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 sw.WriteLine(html);
             }
 
-            var sr = new System.IO.StreamReader(file);
-            var fin = false;
-            // Reads until it finds the "Información actualizada" cell. If the page lacks that
-            // cell, ReadLine returns null and the Contains call throws.
-            while (!fin)
+            using (var sr = new System.IO.StreamReader(file))
             {
-                var line = sr.ReadLine();
-                if (line.Contains("<td class=\"auto-style2\" ") && line.Contains("Información actualizada"))
+                var fin = false;
+                // Reads until it finds the "Información actualizada" cell. If the page lacks that
+                // cell, the loop ends at the end of the file and the date stays empty.
+                while (!fin)
                 {
-                    fin = true;
-                    // Keeps the text after the first '>' and strips the label, the periods and the
-                    // closing tag, leaving only the date words.
-                    strFechaSAT = line.Split(new char[] { '>' }, StringSplitOptions.RemoveEmptyEntries)[1].ToString().Replace("Información actualizada al ", "").Replace(".", "").Replace("</td", "");
+                    var line = sr.ReadLine();
+                    if (line == null) break;
+                    if (line.Contains("<td class=\"auto-style2\" ") && line.Contains("Información actualizada"))
+                    {
+                        fin = true;
+                        // Keeps the text after the first '>' and strips the label, the periods and the
+                        // closing tag, leaving only the date words.
+                        strFechaSAT = line.Split(new char[] { '>' }, StringSplitOptions.RemoveEmptyEntries)[1].ToString().Replace("Información actualizada al ", "").Replace(".", "").Replace("</td", "");
+                    }
                 }
             }
-            sr.Close();
             if (System.IO.File.Exists(file))
             {
                 System.IO.File.Delete(file);
@@ -2325,6 +2327,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 }
             }
 
+            csvFile.Close();
             ColBD = AD.TotalColumnasBD(BookNameP);
             // A positive difference means the file has more columns than the staging table.
             DiffC = ColF - ColBD;
@@ -2572,7 +2575,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
             // True only when the latest LN69 change falls on today's date. An empty LN69 or a
             // missing table gives DateTime default, which is never today.
             DateTime ModifiedDate = FechaActualizacion();
-            var TotalDays = (DateTime.Today - ModifiedDate).Days;
+            var TotalDays = (DateTime.Today - ModifiedDate.Date).Days;
 
             if (TotalDays == 0)
                 return true;
