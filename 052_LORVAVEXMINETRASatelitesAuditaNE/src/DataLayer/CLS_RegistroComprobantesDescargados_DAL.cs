@@ -344,7 +344,8 @@ SATpcfdi.URL As [Resultado]
 from SATProcess SATp 
 left outer join SATProcessCFDI SATpcfdi on SATp.ProcessId = SATpcfdi.SessionId 
 left outer join gMaestraSAT gmS on SATpcfdi.UUID = gmS.UUIDSAT 
-Where SATp.ProcessId = {0}-- And (Format(gmS.FechaTimbradoSAT,'yyyy-MM-dd') Between Format(SATp.InitialDate,'yyyy-MM-dd') And Format(SATp.FinalDate,'yyyy-MM-dd') Or gmS.FechaTimbradoSAT is Null) Order by FinalDate;",
+Where SATp.ProcessId = {0}-- And (Format(gmS.FechaTimbradoSAT,'yyyy-MM-dd') Between Format(SATp.InitialDate,'yyyy-MM-dd') And Format(SATp.FinalDate,'yyyy-MM-dd') Or gmS.FechaTimbradoSAT is Null)
+Order by FinalDate;",
                     SessionId), this.ConnectionString, 900);
                     return x_table;
                 }
