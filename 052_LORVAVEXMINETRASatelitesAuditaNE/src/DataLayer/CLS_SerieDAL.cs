@@ -39,19 +39,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     foreach (DataRow row in dt.Rows)
                     {
                         CLS_SerieInfo info = new CLS_SerieInfo();
-                        // A DataRow indexer returns DBNull rather than null, so these defaults
-                        // apply only in cases the checks catch. A DBNull value still reaches
-                        // Convert and can throw.
-                        info.Id = row["num_doc"] != null ? Convert.ToInt32(row["num_doc"]) : 0;
-                        info.RFC = row["rfc"] != null ? row["rfc"].ToString() : "";
-                        info.OperationType = row["operationtype"] != null ? Convert.ToInt32(row["operationtype"]) : 1;
-                        info.Serie = row["series"] != null ? row["series"].ToString().Trim() : "";
-                        info.Active = row["active"] != null ? Convert.ToBoolean(row["active"]) : false;
-                        info.NextFolio = row["nextFolio"] != null ? Convert.ToInt64(row["nextFolio"]) : 1;
-                        info.BookId = row["BookId"] != null ? Convert.ToInt32(row["BookId"]) : 0;
-                        info.IsRetencion = row["IsRetencion"] != null ? Convert.ToBoolean(row["IsRetencion"]) : false;
-                        info.TimbraFactura = row["TimbraFactura"] != null ? row["TimbraFactura"].ToString() : "";
-                        info.OmitirFactura = row["OmitirFactura"] != null ? Convert.ToBoolean(row["OmitirFactura"]) : true;
+                        // A DataRow indexer returns DBNull for an empty column, which gets these
+                        // defaults.
+                        info.Id = row["num_doc"] != DBNull.Value ? Convert.ToInt32(row["num_doc"]) : 0;
+                        info.RFC = row["rfc"] != DBNull.Value ? row["rfc"].ToString() : "";
+                        info.OperationType = row["operationtype"] != DBNull.Value ? Convert.ToInt32(row["operationtype"]) : 1;
+                        info.Serie = row["series"] != DBNull.Value ? row["series"].ToString().Trim() : "";
+                        info.Active = row["active"] != DBNull.Value ? Convert.ToBoolean(row["active"]) : false;
+                        info.NextFolio = row["nextFolio"] != DBNull.Value ? Convert.ToInt64(row["nextFolio"]) : 1;
+                        info.BookId = row["BookId"] != DBNull.Value ? Convert.ToInt32(row["BookId"]) : 0;
+                        info.IsRetencion = row["IsRetencion"] != DBNull.Value ? Convert.ToBoolean(row["IsRetencion"]) : false;
+                        info.TimbraFactura = row["TimbraFactura"] != DBNull.Value ? row["TimbraFactura"].ToString() : "";
+                        info.OmitirFactura = row["OmitirFactura"] != DBNull.Value ? Convert.ToBoolean(row["OmitirFactura"]) : true;
                         list.Add(info);
                     }
                 }
