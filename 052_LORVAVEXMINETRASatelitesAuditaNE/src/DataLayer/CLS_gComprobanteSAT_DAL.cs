@@ -228,9 +228,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                                 headerTable, "CfdiRelacionadoUUIDSAT"), ConnectionString, 99);
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                throw new Exception(string.Format("AltergComprobanteENC: {0}", ex.Message));
             }
         }
         /// <summary>
