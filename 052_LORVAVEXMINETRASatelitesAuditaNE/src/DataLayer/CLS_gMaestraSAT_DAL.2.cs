@@ -387,6 +387,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SelectSave.AppendLine("end try");
             SelectSave.AppendLine("begin catch");
             SelectSave.AppendLine("rollback tran");
+            SelectSave.AppendLine("declare @ErrMsg nvarchar(4000);");
+            SelectSave.AppendLine("select @ErrMsg = ERROR_MESSAGE();");
+            SelectSave.AppendLine("raiserror(@ErrMsg, 16, 1);");
             SelectSave.AppendLine("end catch");
             SelectSave.AppendLine("select @IdMaestra;");
 
