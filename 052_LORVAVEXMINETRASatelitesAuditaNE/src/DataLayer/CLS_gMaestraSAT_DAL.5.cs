@@ -157,9 +157,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
                             if (lMer.DescripcionesEspecificas.Count > 0)
                             {
-                                lSbCer.AppendLine(@"select @BookId_MercanciaDescEspecifica = cve_bloq, @IdMercanciaDescEspecifica = FOL_ACT from dbconf_bloq where des_bloq = 'MercanciaDescripcionEspecificaSAT' and estatus = 'A';");
                                 foreach (var lDescMer in lMer.DescripcionesEspecificas)
                                 {
+                                    lSbCer.AppendLine(@"select @BookId_MercanciaDescEspecifica = cve_bloq, @IdMercanciaDescEspecifica = FOL_ACT from dbconf_bloq where des_bloq = 'MercanciaDescripcionEspecificaSAT' and estatus = 'A';");
                                     lSbCer.Append(String.Format("Insert into {0}(CVE_BLOQ,  NUM_DOC, FHA_ALTA, USUARIO, CONT_ENC,", MercanciaDescEspecificaTableName));
                                     lSbCer.AppendLine(string.Format("{0},{1},{2},{3},{4}) ", lD.Marca, lD.Modelo, lD.SubModelo, lD.NumeroSerie, lD.OperacionId));
                                     lSbCer.Append(string.Format(" values(@BookId_MercanciaDescEspecifica, @IdMercanciaDescEspecifica,getdate(),'{0}',1,", EscapeSqlText(gUsuario.Iniciales)));
