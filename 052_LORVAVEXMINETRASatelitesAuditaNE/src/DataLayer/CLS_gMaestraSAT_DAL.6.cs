@@ -324,6 +324,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     try
                     {
                         //--- Se agregan los impuestos
+                        if (PagoInfo.Impuestos != null)
                         foreach (Core.EntityObjects.Complementos.Pagos.CLS_ImpuestosSATInfo ImpuestoInfo in PagoInfo.Impuestos)
                         {
                             DataRow drImpuesto = dtPagosImpuestos.NewRow();
@@ -346,6 +347,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             idpagoimp++;
 
                             //--- Se agregan las retenciones
+                            if (ImpuestoInfo.Retenciones != null)
                             foreach (Core.EntityObjects.Complementos.Pagos.CLS_RetencionSATInfo RetInfo in ImpuestoInfo.Retenciones)
                             {
                                 DataRow drPagoRet = dtPagosRetenciones.NewRow();
@@ -369,6 +371,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             }
 
                             //--- Se agregan los traslados
+                            if (ImpuestoInfo.Traslados != null)
                             foreach (Core.EntityObjects.Complementos.Pagos.CLS_TrasladoSATInfo TrasladoInfo in ImpuestoInfo.Traslados)
                             {
                                 DataRow drPagoTras = dtPagosTraslados.NewRow();
@@ -391,7 +394,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             }
                         }
                     }
-                    catch (Exception) { }
+                    catch (Exception) { throw; }
                 }
             }
 
