@@ -103,9 +103,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.AppendLine("SELECT ERROR_MESSAGE() AS ErrorMessage");
                     sb.AppendLine("rollback tran");
                     sb.AppendLine("end catch");
-                    ExecuteWithParameters(sb.ToString(), parametros);
+                    string errorMessage = ExecuteWithParameters(sb.ToString(), parametros);
                     sb.Clear();
-                    UpdateProcessCFDI(true, Funciones.StringLimit("OK", 100), row["UUID"].ToString());
+                    if (errorMessage.Length > 0)
+                        UpdateProcessCFDI(false, Funciones.StringLimit(Funciones.sqlEscape(errorMessage), 100), row["UUID"].ToString());
+                    else
+                        UpdateProcessCFDI(true, Funciones.StringLimit("OK", 100), row["UUID"].ToString());
                 }
                 catch (Exception e)
                 {
@@ -198,9 +201,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.AppendLine("SELECT ERROR_MESSAGE() AS ErrorMessage");
                     sb.AppendLine("rollback tran");
                     sb.AppendLine("end catch");
-                    ExecuteWithParameters(sb.ToString(), parametros);
+                    string errorMessage = ExecuteWithParameters(sb.ToString(), parametros);
                     sb.Clear();
-                    UpdateProcessCFDI(true, Funciones.StringLimit("OK", 100), row["UUID"].ToString());
+                    if (errorMessage.Length > 0)
+                        UpdateProcessCFDI(false, Funciones.StringLimit(Funciones.sqlEscape(errorMessage), 100), row["UUID"].ToString());
+                    else
+                        UpdateProcessCFDI(true, Funciones.StringLimit("OK", 100), row["UUID"].ToString());
                 }
                 catch (Exception e)
                 {
@@ -210,7 +216,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             }
 
         }
-        private void ExecuteWithParameters(string sqlText, Hashtable parametros)
+        private string ExecuteWithParameters(string sqlText, Hashtable parametros)
         {
             using (var connection = new SqlConnection(ConnectionString))
             using (var command = new SqlCommand(sqlText, connection))
@@ -221,7 +227,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     command.Parameters.AddWithValue((string)p.Key, p.Value ?? DBNull.Value);
                 }
                 connection.Open();
-                command.ExecuteNonQuery();
+                return Convert.ToString(command.ExecuteScalar());
             }
         }
         private string GetMonthName(int MM)
@@ -278,13 +284,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         }
         public int GetFolio(String BookName, int numdoc)
         {
-            return (int)SqlHelper.ExecuteScalar("begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq where des_bloq = '" + Funciones.sqlEscape(BookName) + "' and estatus = 'A' " +
+            return (int)SqlHelper.ExecuteScalar("begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq WITH (UPDLOCK, HOLDLOCK) where des_bloq = '" + Funciones.sqlEscape(BookName) + "' and estatus = 'A' " +
                     "update dbconf_bloq set fol_act = (fol_act + " + numdoc.ToString() + ") where des_bloq = '" + Funciones.sqlEscape(BookName) + "' and estatus = 'A' select @fol commit tran", ConnectionString);
         }
 
         public int GetFolio(String BookName, int numdoc, ref SqlConnection connection, ref SqlTransaction transaction)
         {
-            return (int)SqlHelper.ExecuteScalar("begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq where des_bloq = '" + Funciones.sqlEscape(BookName) + "' and estatus = 'A' " +
+            return (int)SqlHelper.ExecuteScalar("begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq WITH (UPDLOCK, HOLDLOCK) where des_bloq = '" + Funciones.sqlEscape(BookName) + "' and estatus = 'A' " +
                     "update dbconf_bloq set fol_act = (fol_act + " + numdoc.ToString() + ") where des_bloq = '" + Funciones.sqlEscape(BookName) + "' and estatus = 'A' select @fol commit tran", connection, transaction);
         }
 
@@ -353,6 +359,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
