@@ -418,7 +418,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 {
                     DateTime ini = System.Convert.ToDateTime(inicio);
                     DateTime fin = System.Convert.ToDateTime(final);
-                    parameters.Add("@FHAINI", ini.ToString("yyyy-MM-dd 00:00:01"));
+                    parameters.Add("@FHAINI", ini.ToString("yyyy-MM-dd 00:00:00"));
                     parameters.Add("@FHAFIN", fin.ToString("yyyy-MM-dd 23:59:59"));
                 }
                 else
@@ -490,7 +490,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 {
                     DateTime ini = System.Convert.ToDateTime(inicio);
                     DateTime fin = System.Convert.ToDateTime(final);
-                    parameters.Add("@FHAINI", ini.ToString("yyyy-MM-dd 00:00:01"));
+                    parameters.Add("@FHAINI", ini.ToString("yyyy-MM-dd 00:00:00"));
                     parameters.Add("@FHAFIN", fin.ToString("yyyy-MM-dd 23:59:59"));
                     return SqlHelper.GetTableFromStoredProcedure("usp_RPT_PAGOSERP_AUDITANET", parameters, CONFIG.SystemConnectionString);
                 }
@@ -511,7 +511,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 {
                     DateTime ini = System.Convert.ToDateTime(inicio);
                     DateTime fin = System.Convert.ToDateTime(final);
-                    parameters.Add("@FHAINI", ini.ToString("yyyy-MM-dd 00:00:01"));
+                    parameters.Add("@FHAINI", ini.ToString("yyyy-MM-dd 00:00:00"));
                     parameters.Add("@FHAFIN", fin.ToString("yyyy-MM-dd 23:59:59"));
                     return SqlHelper.GetTableFromStoredProcedure("usp_RPT_PAGOS_AUDITANET", parameters, CONFIG.SystemConnectionString);
                 }
