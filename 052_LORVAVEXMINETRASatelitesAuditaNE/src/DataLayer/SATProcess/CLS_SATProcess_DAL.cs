@@ -215,9 +215,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
         /// <returns>True cuando el proceso puede ser reintentado</returns>
         public static bool CanRetryProcess(int id)
         {
-            // GetEntiyObject returns null when the process does not exist, and process.SaveInvoice
-            // then throws. Callers must pass an existing id.
+            // GetEntiyObject returns null when the process does not exist, which cannot be retried.
             CLS_SATProcess_Info process = GetEntiyObject(id);
+            if (process == null)
+                return false;
             // The issued counter is checked first. The received counter is checked only if the
             // issued side is not retryable.
             if (process.SaveInvoice && process.RetryImport > 0)
@@ -241,14 +242,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
             {
                 try
                 {
-                    // Any exception is swallowed, so a failed insert of found CFDIs goes unnoticed
-                    // by the caller.
+                    // A failed insert of found CFDIs reaches the caller.
                     bulkInsert.DestinationTableName = CFDITableName; //TableName of Destination  
                     bulkInsert.WriteToServer(dt);
                     bulkInsert.Close();
                 }
                 catch (Exception)
                 {
+                    throw;
                 }
             }
         }
@@ -263,14 +264,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
             {
                 try
                 {
-                    // Only SqlException is caught here. Other errors, such as a column mapping
-                    // InvalidOperationException, reach the caller.
+                    // A failed insert of the cancellations reaches the caller.
                     bulkInsert.DestinationTableName = CANCTableName; //TableName of Destination  
                     bulkInsert.WriteToServer(dt);
                     bulkInsert.Close();
                 }
                 catch (SqlException)
                 {
+                    throw;
                 }
             }
         }
@@ -844,11 +845,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 row["TipoComprobanteSAT"] = Funciones.sqlEscape(MaestraInfo.TipoComprobante);
                 row["AgrupacionIdSAT"] = MaestraInfo.AgrupacionId;
                 row["RFCEmisorSAT"] = Funciones.StringLimit(Funciones.sqlEscape(MaestraInfo.RFCEmisor), 300, string.Empty);
-                // Single quotes are doubled here before sqlEscape runs. The stored text keeps that
-                // doubling, because bulk copy writes values as given.
-                row["RazonSocialEmisorSAT"] = Funciones.StringLimit(Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")), 500, string.Empty);
+                // The names, XmlSAT and AcuseCanceladoSAT are stored as given, because bulk copy
+                // writes values as they are and does not undo doubled quotes.
+                row["RazonSocialEmisorSAT"] = Funciones.StringLimit(MaestraInfo.RazonSocialEmisor, 500, string.Empty);
                 row["RFCReceptorSAT"] = Funciones.StringLimit(Funciones.sqlEscape(MaestraInfo.RFCReceptor), 300, string.Empty);
-                row["RazonSocialReceptorSAT"] = Funciones.StringLimit(Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")), 500, string.Empty);
+                row["RazonSocialReceptorSAT"] = Funciones.StringLimit(MaestraInfo.RazonSocialReceptor, 500, string.Empty);
                 row["SubtotalSAT"] = MaestraInfo.Subtotal;
                 row["DescuentoSAT"] = MaestraInfo.Descuento;
                 row["IvaSAT"] = MaestraInfo.Iva;
@@ -875,11 +876,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 // identifiers get a master row with no XML.
                 if (MaestraInfo.uuid.Length == 36)
                 {
-                    row["XmlSAT"] = Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''"));
+                    row["XmlSAT"] = MaestraInfo.XML;
                 }
                 row["IdPDFSAT"] = MaestraInfo.IdPDF;
                 row["CanceladoContabilizadoSAT"] = MaestraInfo.CanceladoContabilizado ? "1" : "0";
-                row["AcuseCanceladoSAT"] = Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''"));
+                row["AcuseCanceladoSAT"] = MaestraInfo.AcuseCancelado;
                 row["VersionSAT"] = MaestraInfo.VersionCFDI;
                 row["FormaDePagoSAT"] = MaestraInfo.FormaDePago;
                 row["MetodoDePagoSAT"] = MaestraInfo.MetodoDePago;
@@ -1704,10 +1705,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                            .FirstOrDefault().Rows)
                 {
                     rw["NUM_DOC"] = IdMercanciaDescripcionEspecificaSAT + Convert.ToInt32(rw["NUM_DOC"].ToString());
-                    // Specific descriptions were built with a goods offset, yet here they are
-                    // rebased with the foreign trade base. The column is shifted by
-                    // IdComercioExteriorSAT as written.
-                    rw["OperacionIdSAT"] = IdComercioExteriorSAT + Convert.ToInt32(rw["OperacionIdSAT"].ToString());
+                    // Specific descriptions were built with a goods offset, so they are rebased with
+                    // the goods base.
+                    rw["OperacionIdSAT"] = IdComercioExteriorMercanciaSAT + Convert.ToInt32(rw["OperacionIdSAT"].ToString());
                 }
 
                 #region addendasMISATIX
