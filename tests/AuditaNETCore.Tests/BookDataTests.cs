@@ -12,7 +12,8 @@ namespace AuditaNETCore.Tests
 {
     /// <summary>
     /// The library's jobs that run without Guardata.Core, against the SQL Server stand-in: the
-    /// checks before an export to a Zalbeno database and the history of the Art. 69 / 69-B list checks.
+    /// checks before an export to a Zalbeno database, the history of the Art. 69 / 69-B list checks, the 69-B
+    /// list check itself and the list of receipt series.
     /// </summary>
     public class BookDataTests : IClassFixture<BookDataTests.Server>
     {
@@ -88,6 +89,46 @@ namespace AuditaNETCore.Tests
             // a deleted entry is not read back
             history.Delete(id);
             Assert.Null(history.GetEntityObject(id));
+        }
+
+        [Fact]
+        public void Article69BListCheck_ReturnsListedRfcsNotYetInTheBook_AndTodayIsTheDate()
+        {
+            string cs = GLOBAL.CONFIG.SystemConnectionString;
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('RFCArticulo69B', 0, 'RFCArticulo69B')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE RFCArticulo69B (NUM_DOC INT, RFC NVARCHAR(20), FHA_ALTA DATETIME)", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE ln69b (RFC NVARCHAR(20), Nombre NVARCHAR(100), Tipo NVARCHAR(50), InfoSATpresunto NVARCHAR(50), InfoDOFpresunto NVARCHAR(50), InfoDesvirtuaron NVARCHAR(50), "
+                + "InfoDefinitivo NVARCHAR(50), FhaSATpresunto NVARCHAR(20), FhaDOFpresunto NVARCHAR(20), FhaSATdesvirtuaron NVARCHAR(20), FhaDOFdesvirtuaron NVARCHAR(20), FhaSATdefinitivos NVARCHAR(20), "
+                + "FhaDOFdefinitivos NVARCHAR(20), Descargado BIT, FHA_CAMBIO DATETIME)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO RFCArticulo69B (NUM_DOC, RFC) VALUES (5, 'AAA010101AAA')", cs);
+            string yesterday = DateTime.Today.AddDays(-1).ToString("yyyy-MM-dd 23:00:00");
+            SqlHelper.ExecuteNonQuery("INSERT INTO ln69b (RFC, Nombre, Tipo, Descargado, FHA_CAMBIO) VALUES ('AAA010101AAA', 'Uno', 'Definitivo', 1, '" + yesterday + "'), ('BBB010101BBB', 'Dos', 'Presunto', 1, '" + yesterday + "')", cs);
+            var list = new CLS_Articulo69BDAL();
+
+            // an RFC of the list that the book does not hold yet comes back with ID 0, to be inserted
+            var found = list.GetBoletinadosRFC("'AAA010101AAA','BBB010101BBB'").Select("", "RFC");
+            Assert.Equal(new[] { 5, 0 }, new[] { Convert.ToInt32(found[0]["ID"]), Convert.ToInt32(found[1]["ID"]) });
+
+            // a list changed late yesterday was not verified today
+            Assert.False(list.isVerifiedToday());
+            SqlHelper.ExecuteNonQuery("UPDATE ln69b SET FHA_CAMBIO = '" + DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") + "'", cs);
+            Assert.True(list.isVerifiedToday());
+        }
+
+        [Fact]
+        public void SeriesList_GivesTheDefaultsOfEmptyColumns()
+        {
+            string cs = GLOBAL.CONFIG.SystemConnectionString;
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('Aud_Series', 0, 'SeriesT')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SeriesT (num_doc INT, rfc NVARCHAR(20), operationtype INT, series NVARCHAR(10), active BIT, nextFolio INT, BookId INT, "
+                + "IsRetencion BIT, TimbraFactura NVARCHAR(10), OmitirFactura BIT)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO SeriesT (num_doc, rfc, series, active) VALUES (1, 'AAA010101AAA', 'A ', 1)", cs);
+
+            var serie = Assert.Single(new CLS_SerieBAL().GetSeries());
+
+            Assert.Equal("A", serie.Serie);
+            Assert.Equal(new long[] { 1, 1, 0 }, new long[] { serie.OperationType, serie.NextFolio, serie.BookId });
+            Assert.True(serie.OmitirFactura);
         }
     }
 }
