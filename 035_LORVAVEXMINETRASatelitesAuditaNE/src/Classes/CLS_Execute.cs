@@ -170,8 +170,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
 
                     // 2020-02-06: AN Administrar Datos Complementarios
                     case "ANDC":
-                        xERP120010 _xrp10 = new xERP120010();
-                        _xrp10.ShowDialog();
+                        using (xERP120010 _xrp10 = new xERP120010())
+                            _xrp10.ShowDialog();
                         break;
 
                     case "ANDD":
@@ -268,13 +268,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
 
                 
                 parametersOption1.Add(parameters1);
-                new CLS_Report { 
-                    connectionString = GLOBAL.CONFIG.SystemConnectionString 
-                }.PerformReport(Report.Id, parametersOption1, 0);
-                
-                // fin PDF c/QR
+                try
+                {
+                    new CLS_Report { 
+                        connectionString = GLOBAL.CONFIG.SystemConnectionString 
+                    }.PerformReport(Report.Id, parametersOption1, 0);
+                }
+                finally
+                {
+                    // fin PDF c/QR
 
-                qrcode_bal.DeleteQRCode(typeQRCode, parameters1);
+                    qrcode_bal.DeleteQRCode(typeQRCode, parameters1);
+                }
             }
             catch (Exception e)
             {
@@ -340,7 +345,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                 var blReport1 = new CLS_ReportBAL();
                 var source1Report = blReport1.GetReport(source1ID);
                 var source1Questions = blReport1.GetReportVariables(source1ID);
-                var source1QuestionsParameters = new xEBR230013 { ReportQuestions = source1Questions };
+                using var source1QuestionsParameters = new xEBR230013 { ReportQuestions = source1Questions };
                 // The dialog result is not inspected, so the report runs with whatever GetAnswers
                 // returns after the dialog closes.
                 source1QuestionsParameters.ShowDialog();
@@ -350,7 +355,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                 var blReport2 = new CLS_ReportBAL();
                 var source2Report = blReport2.GetReport(source2ID);
                 var source2Questions = blReport2.GetReportVariables(source2ID);
-                var source2QuestionsParameters = new xEBR230013 { ReportQuestions = source2Questions };
+                using var source2QuestionsParameters = new xEBR230013 { ReportQuestions = source2Questions };
                 source2QuestionsParameters.ShowDialog();
                 var source2ReportTable = blReport2.GetReportTableFromStoredProcedure(source2Report, source2QuestionsParameters.GetAnswers());
 
@@ -378,7 +383,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
             if (_params != null && _params.Count > 0)
                 int.TryParse(_params[0], out year);
 
-            new xANC130010() { EjercicioMinYear = year }.ShowDialog();
+            using (xANC130010 viewer = new xANC130010() { EjercicioMinYear = year })
+                viewer.ShowDialog();
         }
 
         /// <summary>
@@ -417,7 +423,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                 {
                     if (questionParams[i] == "|")
                     {
-                        questionResponses.Add(response.Trim());
+                        questionResponses.Add((response ?? string.Empty).Trim());
                         response = null;
                     }
                     else
@@ -468,7 +474,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                 {
                     if (args[i] == "|")
                     {
-                        _params.Add(response.Trim());
+                        _params.Add((response ?? string.Empty).Trim());
                         response = null;
                     }
                     else
@@ -521,7 +527,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                         throw new Exception("Tipo CFDI (" + _params[3] + ") no existe!");
                 }
 
-                xANC140010 visoresForm = new xANC140010();
+                using xANC140010 visoresForm = new xANC140010();
                 visoresForm.TipoVisor = _TipoVisorEnum;
 
                 // default ejercicio current year
