@@ -74,7 +74,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         queryString = queryString + (string.Format(" AND (ISNULL(Maestra.{0},0)=0) ;", "Cancelado"));
                     queryString = queryString.Replace("@ANIO", Anio.ToString());
                     queryString = queryString.Replace("@MES", "'" + (Mes ?? string.Empty).Replace("'", "''") + "'");
-                    queryString = queryString.Replace("@ORIGEN", Origen);
+                    queryString = queryString.Replace("@ORIGEN", (Origen ?? string.Empty).Replace("'", "''"));
                     SqlHelper.ExecuteDatatable(queryString, Connection, 1800);
 
                     return true;
@@ -404,8 +404,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             CFDI.EstatusSAT = Convert.ToString(row[FieldsName.EstatusSAT]);
                         if (row[FieldsName.FechaIniSAT] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[FieldsName.FechaIniSAT])))
                             CFDI.FechaIniSAT = Convert.ToString(row[FieldsName.FechaIniSAT]);
-                        if (row[FieldsName.FechaCancelacion] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[FieldsName.FechaCancelacion])))
-                            CFDI.FechaUltSAT = Convert.ToString(row[FieldsName.FechaCancelacion]);
+                        if (row[FieldsName.FechaUltSAT] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[FieldsName.FechaUltSAT])))
+                            CFDI.FechaUltSAT = Convert.ToString(row[FieldsName.FechaUltSAT]);
                         if (row[FieldsName.MontoPago] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[FieldsName.MontoPago])))
                             CFDI.MontoPago = Convert.ToDecimal(row[FieldsName.MontoPago]);
                         if (row[FieldsName.FechaCancelacion] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[FieldsName.FechaCancelacion])))
