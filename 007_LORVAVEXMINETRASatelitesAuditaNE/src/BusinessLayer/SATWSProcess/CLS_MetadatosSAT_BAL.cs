@@ -152,6 +152,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 {
                     if (!string.IsNullOrEmpty(ProcessReturn.Rows[0]["ERRORMESSAGE"].ToString()))
                     {
+                        throw new Exception(ProcessReturn.Rows[0]["ERRORMESSAGE"].ToString());
                     }
                 }
 
