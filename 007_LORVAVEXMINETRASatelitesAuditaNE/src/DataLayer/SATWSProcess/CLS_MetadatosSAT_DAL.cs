@@ -185,6 +185,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         // Función de borrado lógico
         public int Delete(int Id)
         {
+            if (String.IsNullOrEmpty(HeaderTableName))
+                return 0;
             //Ejecutar el Delete en la columna
             String sSQL = String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1}; SELECT @@RowCount ", HeaderTableName, Id);
             //Ejecutando delete lógico y obtener número de registros cambiados
@@ -308,7 +310,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 //Determinar el nombre de la tabla del libro
                 string HeaderTableName = MaestraDal.GetHeaderTableName(BookName);
                 //Generar la instrucción para buscar aquellos que tienen Estatus = 0 y dentro del rango de fechas proporcionadas.
-                string SQL = "SELECT * FROM " + HeaderTableName + " WHERE Estatus = 0 AND FechaEmision BETWEEN '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND '" + FechaFinal.ToString("yyyy-MM-dd") + "'";
+                string SQL = "SELECT * FROM " + HeaderTableName + " WHERE Estatus = 0 AND NUM_DOC > 0 AND FechaEmision >= '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND FechaEmision < '" + FechaFinal.AddDays(1).ToString("yyyy-MM-dd") + "'";
                 //Obtener la respuesta de la plicación de la base de datos.
                 return SqlHelper.ExecuteDatatable(SQL, ConnectionString);
             }
