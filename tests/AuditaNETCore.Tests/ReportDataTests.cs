@@ -148,6 +148,38 @@ namespace AuditaNETCore.Tests
         }
 
         [Fact]
+        public void VoucherExport_WritesEveryBatchOfThePageIntoOneWorkbook()
+        {
+            SqlHelper.ExecuteNonQuery("CREATE TABLE ExportComprobantes (Id INT, Subtotal FLOAT, Descuento FLOAT, ImporteBase FLOAT, [Total Impuestos Trasladados] FLOAT, "
+                + "[Total Impuestos Retenidos] FLOAT, [Estatus Sat] NVARCHAR(20), Cancelada BIT, [Versión] NVARCHAR(5), [Método De Pago] NVARCHAR(5), [Forma de Pago] NVARCHAR(5), "
+                + "[Condiciones de Pago] NVARCHAR(20), IEPS FLOAT, IVA FLOAT, ISH FLOAT, XMLSAT NVARCHAR(MAX), FechaIniSAT NVARCHAR(20), FechaUltSAT NVARCHAR(20))", cs);
+            for (int id = 1; id <= 3; id++)
+                SqlHelper.ExecuteNonQuery(string.Format("INSERT INTO ExportComprobantes (Id, Subtotal, Descuento, Cancelada, [Versión], XMLSAT) "
+                    + "VALUES ({0}, 100, 0, 0, '4.0', '<cfdi:Comprobante Version=\"4.0\" FormaPago=\"01\" MetodoPago=\"PUE\" />')", id), cs);
+            var taxes = new DataTable();
+            taxes.Columns.Add("ID", typeof(int));
+            taxes.Columns.Add("IMPORTE", typeof(double));
+            taxes.Columns.Add("IMPUESTO", typeof(string));
+            taxes.Columns.Add("IMP", typeof(string));
+            taxes.Rows.Add(3, 8.0, "IEPS", "IEPS 8%");
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xlsx");
+
+            // two rows a sheet batch: the third row goes into a second batch of the same workbook
+            new DataXml_BAL { RowsPerSheet = 2 }.GetData(cs, "SELECT * FROM ExportComprobantes ORDER BY Id", true, taxes, file);
+
+            using (var book = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(file, false))
+            {
+                var rows = book.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<DocumentFormat.OpenXml.Spreadsheet.Row>()
+                    .Select(r => r.Elements<DocumentFormat.OpenXml.Spreadsheet.Cell>().Select(c => c.CellValue.Text).ToList()).ToList();
+                Assert.Equal(4, rows.Count);
+                int ieps = rows[0].IndexOf("IEPS 8%");
+                Assert.Equal(new[] { "1", "2", "3" }, rows.Skip(1).Select(r => r[0]));
+                Assert.Equal(8.0, double.Parse(rows[3][ieps], System.Globalization.CultureInfo.InvariantCulture));
+            }
+            File.Delete(file);
+        }
+
+        [Fact]
         public void MonthlyReconciliation_CountsEachSourceByMonthAndDirection()
         {
             MasterTable();
