@@ -382,7 +382,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
     {
         foreach (GridColumn column in individualGridView.Columns)
         {
-            if (column.FieldName == LocalizedText.a(966341572))
+            if (column.FieldName == LocalizedText.a(966341572) && column.ColumnEdit == null)
             {
                 RepositoryItemCheckEdit checkEdit = (RepositoryItemCheckEdit)individualGridControl.RepositoryItems.Add(LocalizedText.a(966341589));
                 checkEdit.ImageOptions.ImageChecked = ImageResources.GetBitmapTwo();
@@ -422,6 +422,7 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
         {
             configurationForm.ShowDialog();
         }
+        configurationForm.Dispose();
 
         CLS_EstatusInvestigacionBAL statusBal = new CLS_EstatusInvestigacionBAL();
         investigationStatusTable = statusBal.ListaEstatusInvestigacion();
