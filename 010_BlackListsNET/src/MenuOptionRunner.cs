@@ -446,6 +446,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             CLS_ResultInfo cLS_ResultInfo2 = cOMPROBANTESBAL.GetResult(Convert.ToInt32(lTI), oInvoicesModule);
             lItem.SetResultInfo(cLS_ResultInfo2);
             lItem.ShowDialog();
+            lItem.Dispose();
             return;
         }
         System.Windows.Forms.MessageBox.Show("No es posible visualizar más de un registro a la vez", "PDF", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
