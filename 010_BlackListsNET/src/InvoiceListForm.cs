@@ -148,6 +148,7 @@ public sealed partial class InvoiceListForm : LORVAVEX.MINETRA.WinForms.eBookGen
 
                     FRM.SetResultInfo(UI_Result);
                     FRM.ShowDialog();
+                    FRM.Dispose();
                 }
                 else
                 {
