@@ -106,6 +106,12 @@ namespace BlackListsNET.Core.Tests
             Assert.Equal("/listas/xml/", xml);
         }
 
+        [Fact]
+        public void InvoiceView_WithoutTheDirection_OpensNothing()
+        {
+            Assert.Empty(RunOption("Menu\\BlackListsNET\\AdmonClnts\\View", form => { }, "1"));
+        }
+
         /// <summary>The installer's books of one structure, as CHKBlackListsNET's base install creates them.</summary>
         private sealed class Books : LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_AssemblyStructure
         {
