@@ -825,14 +825,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 oQuestion = new CLS_ReportQuestionInfo();
                 oQuestion2 = new CLS_ReportQuestionInfo();
 
-                oQuestion.FilterName = "{CXC_FACTURA.TIPO} >=\"";
+                oQuestion.FilterName = "{CXC_FACTURA.FECHA} >=\"";
                 oQuestion.FilterPrompt = "Del";
                 oQuestion.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion.CompareOperator = "";
                 oQuestion.Obligatorio = true;
                 oQuestionList.Add(oQuestion);
 
-                oQuestion2.FilterName = "{Reporte.ReportName} IN [\"";
+                oQuestion2.FilterName = "AND {CXC_FACTURA.FECHA} <=\"";
                 oQuestion2.FilterPrompt = "Al";
                 oQuestion2.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion2.CompareOperator = "";
@@ -881,14 +881,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 oQuestionList = new List<CLS_ReportQuestionInfo>();
                 oQuestion = new CLS_ReportQuestionInfo();
                 oQuestion2 = new CLS_ReportQuestionInfo();
-                oQuestion.FilterName = "{CXC_FACTURA.TIPO} >=\"";
+                oQuestion.FilterName = "{CXC_FACTURA.FECHA} >=\"";
                 oQuestion.FilterPrompt = "Del";
                 oQuestion.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion.CompareOperator = "";
                 oQuestion.Obligatorio = true;
                 oQuestionList.Add(oQuestion);
 
-                oQuestion2.FilterName = "{Reporte.ReportName} IN [\"";
+                oQuestion2.FilterName = "AND {CXC_FACTURA.FECHA} <=\"";
                 oQuestion2.FilterPrompt = "Al";
                 oQuestion2.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion2.CompareOperator = "";
@@ -937,14 +937,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 oQuestionList = new List<CLS_ReportQuestionInfo>();
                 oQuestion = new CLS_ReportQuestionInfo();
                 oQuestion2 = new CLS_ReportQuestionInfo();
-                oQuestion.FilterName = "{CXC_FACTURA.TIPO} >=\"";
+                oQuestion.FilterName = "{CXC_FACTURA.FECHA} >=\"";
                 oQuestion.FilterPrompt = "Del";
                 oQuestion.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion.CompareOperator = "";
                 oQuestion.Obligatorio = true;
                 oQuestionList.Add(oQuestion);
 
-                oQuestion2.FilterName = "{Reporte.ReportName} IN [\"";
+                oQuestion2.FilterName = "AND {CXC_FACTURA.FECHA} <=\"";
                 oQuestion2.FilterPrompt = "Al";
                 oQuestion2.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion2.CompareOperator = "";
@@ -993,14 +993,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 oQuestionList = new List<CLS_ReportQuestionInfo>();
                 oQuestion = new CLS_ReportQuestionInfo();
                 oQuestion2 = new CLS_ReportQuestionInfo();
-                oQuestion.FilterName = "{CXC_FACTURA.TIPO} >=\"";
+                oQuestion.FilterName = "{CXC_FACTURA.FECHA} >=\"";
                 oQuestion.FilterPrompt = "Del";
                 oQuestion.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion.CompareOperator = "";
                 oQuestion.Obligatorio = true;
                 oQuestionList.Add(oQuestion);
 
-                oQuestion2.FilterName = "{Reporte.ReportName} IN [\"";
+                oQuestion2.FilterName = "AND {CXC_FACTURA.FECHA} <=\"";
                 oQuestion2.FilterPrompt = "Al";
                 oQuestion2.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion2.CompareOperator = "";
@@ -1049,14 +1049,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
                 oQuestionList = new List<CLS_ReportQuestionInfo>();
                 oQuestion = new CLS_ReportQuestionInfo();
                 oQuestion2 = new CLS_ReportQuestionInfo();
-                oQuestion.FilterName = "{CXC_FACTURA.TIPO} >=\"";
+                oQuestion.FilterName = "{CXC_FACTURA.FECHA} >=\"";
                 oQuestion.FilterPrompt = "Del";
                 oQuestion.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion.CompareOperator = "";
                 oQuestion.Obligatorio = true;
                 oQuestionList.Add(oQuestion);
 
-                oQuestion2.FilterName = "{Reporte.ReportName} IN [\"";
+                oQuestion2.FilterName = "AND {CXC_FACTURA.FECHA} <=\"";
                 oQuestion2.FilterPrompt = "Al";
                 oQuestion2.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
                 oQuestion2.CompareOperator = "";
@@ -1225,21 +1225,21 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer
 
             oQuestion4.FilterName = "AND {RPAD_ARTICULO.ACTIVO}=\"";
             oQuestion4.FilterPrompt = "Activo";
-            oQuestion4.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
+            oQuestion4.FieldType = "String";
             oQuestion4.CompareOperator = "";
             oQuestion4.Obligatorio = true;
             oQuestionList.Add(oQuestion4);
 
             oQuestion5.FilterName = "AND {cxc_factura_detalle.idarticulo}=\"";
             oQuestion5.FilterPrompt = "Concepto";
-            oQuestion5.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
+            oQuestion5.FieldType = "String";
             oQuestion5.CompareOperator = "";
             oQuestion5.Obligatorio = true;
             oQuestionList.Add(oQuestion5);
 
             oQuestion6.FilterName = "AND {RCTE_DIVISION.RCTE_DIVISION_ID}=\"";
             oQuestion6.FilterPrompt = "División";
-            oQuestion6.FieldType = CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.GetStringByValue(CoreFoundation.eBOOK.ReportsAddin.CLS_ReportaddinTools.eFilterTypes.Date);
+            oQuestion6.FieldType = "String";
             oQuestion6.CompareOperator = "";
             oQuestion6.Obligatorio = true;
             oQuestionList.Add(oQuestion6);
