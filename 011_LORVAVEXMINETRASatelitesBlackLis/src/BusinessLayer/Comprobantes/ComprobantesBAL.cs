@@ -1073,12 +1073,16 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
 
                 CLS_QRCodeBAL cLS_QRCodeBAL = new CLS_QRCodeBAL();
                 CLS_ResultInfo _comprobante = new CLS_ResultInfo();
-                _comprobante = this.GetResult(IdComprobante, Module);
-                string SelloSAT = this.GetSelloSAT(IdComprobante, Module);
-
-                if (_comprobante != null)
+                foreach (string _qrId in Ids)
                 {
-                    cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                    IdComprobante = Convert.ToInt32(_qrId);
+                    _comprobante = this.GetResult(IdComprobante, Module);
+                    string SelloSAT = this.GetSelloSAT(IdComprobante, Module);
+
+                    if (_comprobante != null)
+                    {
+                        cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                    }
                 }
                 CLS_Report report = new CLS_Report();
                 try
@@ -1087,7 +1091,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                 }
                 finally
                 {
-                    cLS_QRCodeBAL.DeleteQRCode(99, IdComprobante);
+                    foreach (string _qrId in Ids)
+                    {
+                        cLS_QRCodeBAL.DeleteQRCode(99, Convert.ToInt32(_qrId));
+                    }
                 }
             }
             catch (Exception ex)
