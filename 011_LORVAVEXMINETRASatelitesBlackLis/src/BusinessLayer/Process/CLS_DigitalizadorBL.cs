@@ -469,6 +469,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
             {
                 // This also covers exceptions thrown without AddError. HasError and ErrorList are
                 // cleared at the start of each run.
+                if (!HasError)
+                    AddError(string.Format("DigitalizacionLN() : {0}", ex.Message));
                 HasError = true;
             }
             finally
