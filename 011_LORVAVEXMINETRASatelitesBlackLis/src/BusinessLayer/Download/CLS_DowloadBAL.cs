@@ -233,8 +233,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Download
 
                 // The URL must be absolute, or the Uri constructor throws.
                 Uri myURI = new Uri(URL);
-                WebClient webClient = new WebClient();
-                webClient.DownloadFile(myURI, Archivo ?? string.Empty);
+                using (WebClient webClient = new WebClient())
+                {
+                    webClient.DownloadFile(myURI, Archivo ?? string.Empty);
+                }
             }
             catch (Exception ex)
             {
