@@ -363,6 +363,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process
             {
                 DescripcionPaso = "Descargando archivo zip del webservice...";
                 NumeroPaso = "1.0";
+                HasError = false;
+                ErrorList = new List<string>();
 
                 OpenBitacora();
                 result = true;
