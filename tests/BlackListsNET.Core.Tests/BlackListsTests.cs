@@ -212,6 +212,10 @@ namespace BlackListsNET.Core.Tests
                     var vouchers = processes.FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo { ProgramName = "RelacionB" }).OrderBy(b => b.Order).ToList();
                     Assert.Equal(new[] { "VERXML", "DESCXML", "VERPDF", "DESCPDF" }, vouchers.Select(b => b.Prompt));
                     Assert.All(vouchers, b => Assert.True(System.IO.File.Exists(b.IconPath)));
+                    Assert.All(vouchers, b => Assert.NotEmpty(processes.DownloadIconImageFile(b.Id)));
+                    // The ribbon's first group holds the options of the menu "Textos Disponibles 69".
+                    var group = SqlHelper.ExecuteDatatable("SELECT I.[FN_Name] FROM [RIBBON_CONFIG] I JOIN [RIBBON_CONFIG] G ON I.[FN_Parent_Id] = G.[FN_Id] WHERE G.[FN_Name] = 'Catalogo Textos Disponibles' ORDER BY I.[FN_Order]", LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString);
+                    Assert.Equal(new[] { "Consulta 69", "Digitalizar artículo 69 escaneado" }, group.Rows.Cast<System.Data.DataRow>().Select(r => r[0].ToString()));
 
                     // The local verification of the suppliers against article 69 through the library's entry (no process id,
                     // so no ServerZero), with the list settings emptied: it records itself in the history book, then stops at the settings.
