@@ -219,6 +219,13 @@ namespace BlackListsNET.Core.Tests
 
                     // The local verification of the suppliers against article 69 through the library's entry (no process id,
                     // so no ServerZero), with the list settings emptied: it records itself in the history book, then stops at the settings.
+                    // A 69-B check of an RFC before the list is downloaded fails, and records the failure under 69-B.
+                    var verifier = new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verification.CLS_VerificationBAL();
+                    int log = verifier.GuardarBitacoraVerificacion(0, string.Empty, "769", CLS_Enums_Info.ArticleType.Articulo69B, null, 0, null);
+                    var connection = new System.Data.SqlClient.SqlConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
+                    Assert.Throws<Exception>(() => verifier.ValidateIndividualArticulo69B(CLS_Enums_Info.OriginType.Proveedores, "AAA010101AAA", CLS_Enums_Info.VerificationType.Local, ref connection, log, CLS_Enums_Info.SaveInvoiceTotals.NoGuardar, CLS_Enums_Info.InvoicesModule.Guardata));
+                    Assert.Equal("69-B", new CLS_HistorialVerificacionArticulo69BAL().GetEntityObject(log).Articulo);
+
                     SqlHelper.ExecuteNonQuery("DELETE FROM [ConfiguracionLN]", LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
                     var steps = new Steps();
                     System.Threading.SynchronizationContext.SetSynchronizationContext(steps);
