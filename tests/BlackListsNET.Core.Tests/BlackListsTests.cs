@@ -167,6 +167,20 @@ namespace BlackListsNET.Core.Tests
             Assert.True(foundUnknown);
             Assert.Equal(new object[] { 0, 0 }, none.ToArray());
         }
+
+        [Fact]
+        public void Digitizer_AfterAFailedSearch_TheNextSearchEndsWithoutErrors()
+        {
+            db.Execute("INSERT INTO [CONF_BLOQ] ([Name], [HeaderTableName], [Status]) VALUES ('BookNameOfDigitalization', 'Digitalizados69', 0)");
+            var digitizer = new CLS_DigitalizadorBL(new CLS_LorvavexProcess_Info { Id = 1, NAME = "Digitalizador", SERVER0 = false, FORM = false }) { RFC = "CCC010101CCC", Origen = CLS_Enums_Info.OriginType.Clientes };
+
+            digitizer.Start();
+            Assert.StartsWith("1$%&0$%&GetListaDocumentos()", digitizer.strResult);
+            db.Execute("CREATE TABLE [Digitalizados69] ([Id] INT, [BookId] INT, [DocId] INT, [RFC] NVARCHAR(13), [Tipo_Articulo] INT, [Descripcion] NVARCHAR(100), [FileData] INT, [FileName] NVARCHAR(100), [FileFullName] NVARCHAR(100), [FileType] NVARCHAR(10), [FileSizeDoc] INT, [Observaciones] NVARCHAR(100))");
+            digitizer.Start();
+
+            Assert.Equal("1$%&1$%&OK", digitizer.strResult);
+        }
     }
 
     /// <summary>
