@@ -410,12 +410,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             if (Ds.Tables["OtroPago"].Columns.Contains("Importe")) _OtroPago.Importe = decimal.Parse(OtroPago["Importe"].ToString());
                             if (Ds.Tables.Contains("SubsidioAlEmpleo"))
                             {
-                                // The SubsidioAlEmpleo table holds subsidy rows for the whole
-                                // document, not per payment. Every OtroPago therefore gets a
-                                // subsidy built from the last row of that table, whichever payment
-                                // it came from in the XML. The same holds for
-                                // CompensacionSaldosAFavor below.
-                                foreach (DataRow Subsidio in Ds.Tables["SubsidioAlEmpleo"].Rows)
+                                // Only the subsidy rows nested under this OtroPago in the XML are
+                                // read. The same holds for CompensacionSaldosAFavor below.
+                                foreach (DataRow Subsidio in OtroPago.GetChildRows("OtroPago_SubsidioAlEmpleo"))
                                 {
                                     CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity _Subsidio = new SubsidioAlEmpleoEntity();
                                     if (Ds.Tables["SubsidioAlEmpleo"].Columns.Contains("SubsidioCausado")) _Subsidio.SubsidioCausado = decimal.Parse(Subsidio["SubsidioCausado"].ToString());
@@ -424,7 +421,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             }
                             if (Ds.Tables.Contains("CompensacionSaldosAFavor"))
                             {
-                                foreach (DataRow CompensacionSaldosAFavor in Ds.Tables["CompensacionSaldosAFavor"].Rows)
+                                foreach (DataRow CompensacionSaldosAFavor in OtroPago.GetChildRows("OtroPago_CompensacionSaldosAFavor"))
                                 {
                                     CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity _CompensacionSaldosAFavor = new CompensacionSaldosAFavorEntity();
                                     if (Ds.Tables["CompensacionSaldosAFavor"].Columns.Contains("SaldoAFavor")) _CompensacionSaldosAFavor.SaldoAFavor = decimal.Parse(CompensacionSaldosAFavor["SaldoAFavor"].ToString());
