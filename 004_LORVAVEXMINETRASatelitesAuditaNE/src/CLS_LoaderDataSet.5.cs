@@ -71,7 +71,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 // Only transferred taxes with code "002" are summed. Withholdings do not reduce
                 // this figure. Two transfers of 16.00 and 8.00 give 24.
                 double Iva = 0;
-                if (comprobante.Impuestos.Traslados.Count > 0)
+                if (comprobante.Impuestos != null && comprobante.Impuestos.Traslados.Count > 0)
                 {
 
                     foreach (ComprobanteImpuestosTraslado traslado in comprobante.Impuestos.Traslados)
@@ -368,6 +368,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         {
             try
             {
+                if (Comprobante.Impuestos != null)
                 foreach (var traslado in Comprobante.Impuestos.Traslados)
                 {
                     // This counter is shared with the local transfers that LoadTrasladosLocales33
@@ -409,6 +410,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         {
             try
             {
+                if (Comprobante.Impuestos != null)
                 foreach (var retencion in Comprobante.Impuestos.Retenciones)
                 {
                     int IdClsImpuestosRetenciones = data.Tables["ImpuestosRetenciones"].Rows.Count;
