@@ -1,0 +1,87 @@
+using NorlaTix.Tests;
+using System;
+using System.Data;
+using System.IO;
+using System.Linq;
+using LORVAVEX.EVRERA;
+using LORVAVEX.EVRERA.BusinessLayer;
+using LORVAVEX.EVRERA.DataAccess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Importacion;
+using Xunit;
+
+namespace AuditaNETCore.Tests
+{
+    /// <summary>
+    /// The SAT import's loader (CLS_LoaderDataSet) reading CFDI files into its in-memory books, as the import does
+    /// before its bulk copy, on the SQL Server stand-in (the master it checks for stored UUIDs).
+    /// </summary>
+    public class LoaderTests : IDisposable
+    {
+        private readonly SqlServerStandIn standIn = new SqlServerStandIn();
+        private readonly string folder = Path.Combine(Path.GetTempPath(), "LoaderTests" + Guid.NewGuid().ToString("N"));
+        private readonly CLS_LoaderDataSet loader;
+
+        public LoaderTests()
+        {
+            string cs = standIn.ConnectionString("System");
+            GLOBAL.CONFIG = new CLS_Config99("Lorvavex", Path.GetTempPath()) { SystemConnectionString = cs, PassConnectionString = standIn.ConnectionString("Pass") };
+            GLOBAL.gUsuario = LORVAVEX.EVRERA.Classes.CLS_USUARIO.GetUsuaurioByLogin_("admin");
+            SqlHelper.ExecuteNonQuery("CREATE TABLE gMaestraSAT (Num_Doc INT, UUIDSAT NVARCHAR(50))", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE gAgrupacionesSAT (Num_Doc INT, NombreSAT NVARCHAR(50), DescripcionSAT NVARCHAR(50), PrintFormaNameSAT NVARCHAR(50), "
+                + "ParentIdSAT INT, OrigenSAT NVARCHAR(50), TipoComprobanteSAT NVARCHAR(20), IsDefaultSAT BIT)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO gAgrupacionesSAT VALUES (3, 'Sin clasificar', '', '', 0, 'Clientes', 'i', 1)", cs);
+            Directory.CreateDirectory(folder);
+            loader = new CLS_LoaderDataSet();
+            loader.SetConfig(null);
+            loader.SetConfigImport(new CLS_LoaderSettings { FolderErrorsDefault = Path.Combine(folder, "errores"), TipoFecha = "", RFCCompany = "AAA010101AAA", KeepFiles = true });
+            loader.SetLoaderQuery(cs, "gMaestraSAT", "UUIDSAT");
+        }
+
+        public void Dispose()
+        {
+            GLOBAL.CONFIG = null;
+            standIn.Dispose();
+            Directory.Delete(folder, true);
+        }
+
+        private DataSet Load(string name, string xml)
+        {
+            string path = Path.Combine(folder, name);
+            File.WriteAllText(path, xml);
+            return loader.LoadFile(path);
+        }
+
+        private const string Cfdi33 = "<?xml version=\"1.0\" encoding=\"UTF-8\"?>"
+            + "<cfdi:Comprobante xmlns:cfdi=\"http://www.sat.gob.mx/cfd/3\" xmlns:tfd=\"http://www.sat.gob.mx/TimbreFiscalDigital\" Version=\"3.3\" Serie=\"A\" Folio=\"7\" "
+            + "Fecha=\"2024-03-05T10:00:00\" SubTotal=\"300.00\" Total=\"316.00\" Moneda=\"MXN\" TipoDeComprobante=\"I\" FormaPago=\"01\" MetodoPago=\"PUE\" LugarExpedicion=\"64000\">"
+            + "<cfdi:Emisor Rfc=\"AAA010101AAA\" Nombre=\"Yo\" RegimenFiscal=\"601\"/>"
+            + "<cfdi:Receptor Rfc=\"BBB010101BBB\" Nombre=\"Cliente\" UsoCFDI=\"G03\"/>"
+            + "<cfdi:Conceptos>"
+            + "<cfdi:Concepto ClaveProdServ=\"01010101\" Cantidad=\"1\" ClaveUnidad=\"H87\" Descripcion=\"Tornillos\" ValorUnitario=\"100.00\" Importe=\"100.00\">"
+            + "<cfdi:Impuestos><cfdi:Traslados><cfdi:Traslado Base=\"100.00\" Impuesto=\"002\" TipoFactor=\"Tasa\" TasaOCuota=\"0.160000\" Importe=\"16.00\"/></cfdi:Traslados></cfdi:Impuestos>"
+            + "</cfdi:Concepto>"
+            + "<cfdi:Concepto ClaveProdServ=\"01010101\" Cantidad=\"1\" ClaveUnidad=\"E48\" Descripcion=\"Libro\" ValorUnitario=\"200.00\" Importe=\"200.00\"/>"
+            + "</cfdi:Conceptos>"
+            + "<cfdi:Impuestos TotalImpuestosTrasladados=\"16.00\"><cfdi:Traslados><cfdi:Traslado Impuesto=\"002\" TipoFactor=\"Tasa\" TasaOCuota=\"0.160000\" Importe=\"16.00\"/></cfdi:Traslados></cfdi:Impuestos>"
+            + "<cfdi:Complemento><tfd:TimbreFiscalDigital Version=\"1.1\" UUID=\"11111111-2222-3333-4444-555555555555\" FechaTimbrado=\"2024-03-05T10:05:00\" RfcProvCertif=\"SAT970701NN3\" SelloCFD=\"x\" NoCertificadoSAT=\"1\" SelloSAT=\"x\"/></cfdi:Complemento>"
+            + "</cfdi:Comprobante>";
+
+        [Fact]
+        public void AnInvoiceWithALineWithoutTaxesLoadsAllItsLines()
+        {
+            DataSet data = Load("factura.xml", Cfdi33);
+
+            Assert.Equal("OK", Assert.Single(data.Tables["gBitacora"].Rows.Cast<DataRow>())["Message"]);
+            Assert.Equal("11111111-2222-3333-4444-555555555555", Assert.Single(data.Tables["gMaestra"].Rows.Cast<DataRow>())["UUID"]);
+            Assert.Equal(new[] { "Tornillos", "Libro" }, data.Tables["gComprobanteDET"].Rows.Cast<DataRow>().Select(r => r["Descripcion"].ToString()));
+
+            // an invoice with no tax block at all loads too
+            string untaxed = Cfdi33.Replace("11111111-", "21111111-").Replace("Total=\"316.00\"", "Total=\"200.00\"");
+            untaxed = untaxed.Remove(untaxed.IndexOf("<cfdi:Concepto "), untaxed.IndexOf("<cfdi:Concepto ", untaxed.IndexOf("</cfdi:Concepto>")) - untaxed.IndexOf("<cfdi:Concepto "));
+            untaxed = untaxed.Remove(untaxed.IndexOf("<cfdi:Impuestos "), untaxed.IndexOf("<cfdi:Complemento>") - untaxed.IndexOf("<cfdi:Impuestos "));
+            data = Load("sinimpuestos.xml", untaxed);
+            Assert.Equal("OK", data.Tables["gBitacora"].Rows[1]["Message"]);
+            Assert.Equal(0d, Convert.ToDouble(data.Tables["gMaestra"].Rows[1]["Iva"]));
+        }
+    }
+}
