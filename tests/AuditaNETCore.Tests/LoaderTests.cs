@@ -66,6 +66,38 @@ namespace AuditaNETCore.Tests
             + "<cfdi:Complemento><tfd:TimbreFiscalDigital Version=\"1.1\" UUID=\"11111111-2222-3333-4444-555555555555\" FechaTimbrado=\"2024-03-05T10:05:00\" RfcProvCertif=\"SAT970701NN3\" SelloCFD=\"x\" NoCertificadoSAT=\"1\" SelloSAT=\"x\"/></cfdi:Complemento>"
             + "</cfdi:Comprobante>";
 
+        private const string Nomina33 = "<?xml version=\"1.0\" encoding=\"UTF-8\"?>"
+            + "<cfdi:Comprobante xmlns:cfdi=\"http://www.sat.gob.mx/cfd/3\" xmlns:tfd=\"http://www.sat.gob.mx/TimbreFiscalDigital\" xmlns:nomina12=\"http://www.sat.gob.mx/nomina12\" "
+            + "Version=\"3.3\" Serie=\"N\" Folio=\"9\" Fecha=\"2024-03-15T10:00:00\" SubTotal=\"1500.00\" Total=\"1500.00\" Moneda=\"MXN\" TipoDeComprobante=\"N\" "
+            + "FormaPago=\"99\" MetodoPago=\"PUE\" LugarExpedicion=\"64000\">"
+            + "<cfdi:Emisor Rfc=\"AAA010101AAA\" Nombre=\"Yo\" RegimenFiscal=\"601\"/>"
+            + "<cfdi:Receptor Rfc=\"CCC010101CCC\" Nombre=\"Jubilado\" UsoCFDI=\"P01\"/>"
+            + "<cfdi:Conceptos><cfdi:Concepto ClaveProdServ=\"84111505\" Cantidad=\"1\" ClaveUnidad=\"ACT\" Descripcion=\"Pago de nómina\" ValorUnitario=\"1500.00\" Importe=\"1500.00\"/></cfdi:Conceptos>"
+            + "<cfdi:Complemento>"
+            + "<nomina12:Nomina Version=\"1.2\" TipoNomina=\"O\" FechaPago=\"2024-03-15\" FechaInicialPago=\"2024-03-01\" FechaFinalPago=\"2024-03-15\" NumDiasPagados=\"15\" TotalPercepciones=\"1500.00\">"
+            + "<nomina12:Emisor RegistroPatronal=\"A1234567890\"/>"
+            + "<nomina12:Receptor Curp=\"XEXX010101HNEXXXA4\" NumSeguridadSocial=\"12345678901\" FechaInicioRelLaboral=\"2000-01-01\" Antigüedad=\"P1255W\" TipoContrato=\"01\" "
+            + "TipoRegimen=\"12\" NumEmpleado=\"15\" PeriodicidadPago=\"04\" ClaveEntFed=\"NLE\"/>"
+            + "<nomina12:Percepciones TotalJubilacionPensionRetiro=\"1000.00\" TotalSueldos=\"500.00\" TotalGravado=\"500.00\" TotalExento=\"1000.00\">"
+            + "<nomina12:Percepcion TipoPercepcion=\"039\" Clave=\"039\" Concepto=\"Pensión\" ImporteGravado=\"0.00\" ImporteExento=\"1000.00\"/>"
+            + "<nomina12:Percepcion TipoPercepcion=\"038\" Clave=\"038\" Concepto=\"Ayuda\" ImporteGravado=\"500.00\" ImporteExento=\"0.00\"/>"
+            + "<nomina12:JubilacionPensionRetiro TotalUnaExhibicion=\"1000.00\" IngresoAcumulable=\"0.00\" IngresoNoAcumulable=\"1000.00\"/>"
+            + "</nomina12:Percepciones></nomina12:Nomina>"
+            + "<tfd:TimbreFiscalDigital Version=\"1.1\" UUID=\"31111111-2222-3333-4444-555555555555\" FechaTimbrado=\"2024-03-15T10:05:00\" RfcProvCertif=\"SAT970701NN3\" SelloCFD=\"x\" NoCertificadoSAT=\"1\" SelloSAT=\"x\"/>"
+            + "</cfdi:Complemento></cfdi:Comprobante>";
+
+        [Fact]
+        public void APayrollReceiptWithAPensionGivesOnePensionRow()
+        {
+            // the receipts' book of a 1.2 payroll, as the loader builds it for gRecibos from the 3.3 voucher
+            string path = Path.Combine(folder, "nomina.xml");
+            File.WriteAllText(path, Nomina33);
+            var voucher = loader.LoadComprobanteNomina33to32(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(path));
+            DataTable receipts = Assert.Single(loader.GetNomina12BookDataSet_List(path, voucher, "31111111-2222-3333-4444-555555555555"));
+            Assert.Equal(new[] { "J", "P", "P" }, receipts.Rows.Cast<DataRow>().Select(r => r["TipoMovimiento"].ToString()).OrderBy(t => t));
+            Assert.Equal(1000d, Convert.ToDouble(receipts.Select("TipoMovimiento = 'J'")[0]["JubTotalPagado"]));
+        }
+
         [Fact]
         public void AnInvoiceWithALineWithoutTaxesLoadsAllItsLines()
         {
