@@ -485,7 +485,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 double iva = 0;
                 if (Comprobante40.Impuestos != null)
                 {
-                    if (Comprobante40.Impuestos.Traslados.Count > 0)
+                    if (Comprobante40.Impuestos.Traslados != null && Comprobante40.Impuestos.Traslados.Count > 0)
                     {
                         foreach (CFDlibSerializer.Entities.Cfd40.ComprobanteImpuestosTraslado traslado in Comprobante40.Impuestos.Traslados)
                         {
