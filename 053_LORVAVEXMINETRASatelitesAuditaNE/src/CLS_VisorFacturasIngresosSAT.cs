@@ -253,6 +253,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 if (e.Url.AbsoluteUri.StartsWith(Links.Declaraciones.HomeMainSat + "/Bridge/ConsultaIngreso/?rfc="))
                 {
                     this.ImportVisorSAT();
+                    return;
                 }
 
 
@@ -292,7 +293,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // On any failure the session is closed on the portal before the error is recorded,
                 // unless the failure came during log out itself, which would loop.
                 if (CurrentStep != Steps.LogOut)
+                {
+                    CurrentStep = Steps.LogOut;
                     this.HideWebBrowser.Navigate(Links.Declaraciones.LogOut);
+                }
 
                 this.ProcessError(string.Format("SATWebBrowser_DocumentCompleted: {0}", ex.Message));
             }
@@ -405,7 +409,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                             var children = ((HtmlElement)child).InnerText.Trim();
                             if (children == Year.ToString())
                             {
-                                htmlSelect.SetAttribute("selected", "true");
+                                ((HtmlElement)child).SetAttribute("selected", "true");
                                 htmlSelect.InvokeMember("onchange");
                                 break;
                             }
