@@ -180,11 +180,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 }
 
                 // This check runs whatever the step, because the JSON response loads while the
-                // step is still InicHomeVisor; the import then sets the step to LogOut, and the
-                // switch below closes the session.
+                // step is still InicHomeVisor; the import then sets the step to LogOut and opens
+                // the log out page, whose load closes the session.
                 if (e.Url.AbsoluteUri.StartsWith(Links.Declaraciones.HomeMainSat + "/Bridge/ConsultaIngreso/?rfc="))
                 {
                     ImportVisorSAT();
+                    return;
                 }
 
                 // Short pause so scripts on the page finish before the next step touches the DOM.
@@ -222,6 +223,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // retried while logging out, to avoid a loop.
                 if (CurrentStep != Steps.LogOut)
                 {
+                    CurrentStep = Steps.LogOut;
                     HideWebBrowser.Navigate(Links.Declaraciones.LogOut);
                 }
                 ProcessError(string.Format("SATWebBrowser_DocumentCompleted: {0}", ex.Message));
