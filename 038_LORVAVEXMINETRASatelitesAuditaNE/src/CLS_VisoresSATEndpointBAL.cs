@@ -100,7 +100,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             VisorJSONCollection = new Dictionary<int, string>();
             RegimenesAmpliadoCollection = new Dictionary<int, string>();
         }
-        public CLS_VisoresSATEndpointBAL(WebBrowser webBrowser) : base(webBrowser) { }
+        public CLS_VisoresSATEndpointBAL(WebBrowser webBrowser) : base(webBrowser)
+        {
+            VisorJSONCollection = new Dictionary<int, string>();
+            RegimenesAmpliadoCollection = new Dictionary<int, string>();
+        }
 
         /// <summary>
         /// Downloads the certificate and key, opens the visor root and, when WaitForFinish is set,
