@@ -170,6 +170,23 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
         }
 
         /// <summary>
+        /// Pumps messages until the page loaded after the form submit replaces the given document,
+        /// or 10 seconds pass.
+        /// </summary>
+        private void WaitForSubmittedPage(System.Windows.Forms.HtmlDocument previousDocument)
+        {
+            DateTime limit = DateTime.Now.AddSeconds(10);
+            while (DateTime.Now < limit
+                && (this.HideWebBrowser.Document == null
+                    || this.HideWebBrowser.Document == previousDocument
+                    || this.HideWebBrowser.ReadyState != WebBrowserReadyState.Complete))
+            {
+                System.Windows.Forms.Application.DoEvents();
+                System.Threading.Thread.Sleep(50);
+            }
+        }
+
+        /// <summary>
         /// Signs the portal's login token with the E.FIRMA and submits the certificate form. Call
         /// it once the login page is loaded; it waits up to 10 seconds for the "tokenuuid" element.
         /// Every failure is rethrown with the "Login_eFirmaSAT:" prefix and only the inner message
@@ -278,9 +295,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
                     // "fert" must be filled before FirmaGenerica runs, because the script submits
                     // the form immediately.
                     this.HideWebBrowser.Document.GetElementById("fert").SetAttribute("value", verfecha);
+                    System.Windows.Forms.HtmlDocument previousDocument = this.HideWebBrowser.Document;
                     this.HideWebBrowser.Document.InvokeScript("FirmaGenerica");
-                    // Checked right after the submit on the same document, so a revocation message
-                    // appears here only if it is already present or shows up synchronously.
+                    // Checked once the response page of the submit has loaded.
+                    WaitForSubmittedPage(previousDocument);
                     System.Windows.Forms.HtmlElement divError = this.HideWebBrowser.Document.GetElementById("divError");
                     if (divError != null)
                     {
@@ -462,7 +480,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
                         MssgGral = "Por favor espere..."
                     });
 
+                System.Windows.Forms.HtmlDocument previousDocument = this.HideWebBrowser.Document;
                 this.HideWebBrowser.Document.InvokeScript("FirmaGenerica");
+                WaitForSubmittedPage(previousDocument);
 
                 if (callback != null)
                     callback.FireEvent(new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BackgroundTask2.CLS_BackgroundResponseInfo()
