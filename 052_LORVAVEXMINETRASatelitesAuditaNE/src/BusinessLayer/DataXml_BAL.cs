@@ -70,7 +70,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         for (int i = 0; i < columns.Count; i++)
                         {
                             object var = reader[i];
-                            dataRow[columns[i]] = var;
+                            dataRow[i] = var;
                         }
                         // The base amount is Subtotal minus Descuento, with a null value taken as
                         // 0. Example: 1000 - 150 = 850. The query must return columns named
@@ -123,15 +123,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         {
                             registros = 0;
                             #region Changes to DATA (COLUMN NAMES, MAP TO IMPUESTOS, CLEAN ROWS,ETC)
-                            // ChangesData renames and drops columns on ResultsData itself, and it
-                            // also clears and disposes the Impuesto table. Later rows still write
-                            // to "IEPS", "IVA", "ISH" and "XMLSAT", so those names must still
-                            // exist after this call.
-                            ChangesData(Impuesto);
+                            // ChangesData renames and drops columns on the chunk table, so later
+                            // rows are buffered in a fresh table with the original columns, and the
+                            // tax table is passed as a copy so it stays intact.
+                            DataTable pending = ResultsData.Clone();
+                            ChangesData(Impuesto != null ? Impuesto.Copy() : null);
                             #endregion
                             //procesamos el resultado y lo guardamos como excel.
+                            // Only the first chunk may create the file; later chunks add to it.
                             Process(firstTime, FileNameExcel);
+                            firstTime = false;
                             ResultsData.Clear();
+                            ResultsData = pending;
                         }                        
                     }
 
@@ -579,8 +582,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             finally
             {
-                // This disposes the caller's tax table, so the row loop in GetData sees it as
-                // empty after the first chunk.
+                // This disposes the tax table it is given; GetData passes a copy for each full
+                // chunk.
                 ClearData(Impuesto);
                 ClearData(colsImpuestos);
             }
