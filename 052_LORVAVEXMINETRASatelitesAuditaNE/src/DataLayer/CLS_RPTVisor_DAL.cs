@@ -932,7 +932,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sql.AppendLine("	SET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(Fecha_Factura)'+ CHAR(13)");
                 sql.AppendLine("END ELSE BEGIN");
                 sql.AppendLine("	IF (@TIPOFECHA=1) BEGIN");
-                sql.AppendLine("		SET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
+                sql.AppendLine("		SET @SQL= @SQL + 'YEAR(FECHA_TIMBRADO),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
                 sql.AppendLine("	END");
                 sql.AppendLine("END");
 
@@ -958,7 +958,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sql.AppendLine("	SET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(Fecha_Factura)'+ CHAR(13)");
                 sql.AppendLine("END ELSE BEGIN");
                 sql.AppendLine("	IF (@TIPOFECHA=1) BEGIN");
-                sql.AppendLine("		SET @SQL= @SQL + 'YEAR(Fecha_Factura),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
+                sql.AppendLine("		SET @SQL= @SQL + 'YEAR(FECHA_TIMBRADO),MONTH(FECHA_TIMBRADO)'+ CHAR(13)");
                 sql.AppendLine("	END");
                 sql.AppendLine("END");
 
@@ -1118,7 +1118,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sql.AppendLine("	SET @SQL='UPDATE  R1 '+ CHAR(13)");
                 sql.AppendLine("	SET @SQL= @SQL + 'SET R1.'+ @CAMPOUSD +'  = R2.SUBTOTAL_USD '+ CHAR(13)");
                 sql.AppendLine("	SET @SQL= @SQL + 'FROM #RESUMENXANIOMES R1  '+ CHAR(13)");
-                sql.AppendLine("	SET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID  = R2.ID AND R2.TIPO = R1.TIPO'+ CHAR(13)");
+                sql.AppendLine("	SET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID  = R2.ID AND R2.TIPO = R1.TIPO AND ISNULL(R2.MONEDA,'''') = ISNULL(R1.MONEDA,'''')'+ CHAR(13)");
                 // The month is matched with the numeric @MESINT, not the name in @MES, because
                 // #RESUMEN stores MES as INT.
                 sql.AppendLine("	SET @SQL= @SQL + 'WHERE R2.CANCELADO= R1.CANCELADO AND R2.ANIO='+ CAST(@ANIO AS NVARCHAR(50)) +' AND R2.MES='+CAST(@MESINT AS NVARCHAR(50))+ CHAR(13)");
@@ -1128,7 +1128,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sql.AppendLine("	SET @SQL='UPDATE  R1 '+ CHAR(13)");
                 sql.AppendLine("	SET @SQL= @SQL + 'SET R1.'+ @CAMPOMXN +' = R2.SUBTOTAL_MXN '+ CHAR(13)");
                 sql.AppendLine("	SET @SQL= @SQL + 'FROM #RESUMENXANIOMES R1 '+ CHAR(13)");
-                sql.AppendLine("	SET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID = R2.ID AND R2.TIPO = R1.TIPO  '+ CHAR(13)");
+                sql.AppendLine("	SET @SQL= @SQL + 'INNER JOIN #RESUMEN R2 ON R1.ID = R2.ID AND R2.TIPO = R1.TIPO AND ISNULL(R2.MONEDA,'''') = ISNULL(R1.MONEDA,'''')  '+ CHAR(13)");
                 sql.AppendLine("	SET @SQL= @SQL + 'WHERE R2.CANCELADO= R1.CANCELADO AND R2.ANIO='+ CAST(@ANIO AS NVARCHAR(50)) +' AND R2.MES='+CAST(@MESINT AS NVARCHAR(50))+ CHAR(13)");
                 sql.AppendLine("	EXECUTE SP_EXECUTESQL @SQL	");
                 sql.AppendLine("");
@@ -1663,7 +1663,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sql.AppendLine("UPDATE #TMP SET MES =");
                 sql.AppendLine("CASE WHEN MES= 'Enero' THEN '(01) Enero' ");
                 sql.AppendLine("	 WHEN MES= 'Febrero' THEN '(02) Febrero' ");
-                sql.AppendLine("	 WHEN MES= 'Marzo' THEN '(03 )Marzo' ");
+                sql.AppendLine("	 WHEN MES= 'Marzo' THEN '(03) Marzo' ");
                 sql.AppendLine("	 WHEN MES= 'Abril' THEN '(04) Abril'");
                 sql.AppendLine("	 WHEN MES= 'Mayo' THEN '(05) Mayo'");
                 sql.AppendLine("	 WHEN MES= 'Junio' THEN '(06) Junio'");
