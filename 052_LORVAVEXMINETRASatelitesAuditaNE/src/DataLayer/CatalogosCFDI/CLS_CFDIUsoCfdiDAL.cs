@@ -150,8 +150,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
             try
             {
                 // Download the excel catalog
-                WebClient Client = new WebClient();
-                Client.DownloadFile(new System.Uri(string.Format(@"{0}{1}", CatalogosSATWebFolder, CatalogoExcelFileName)), ExcelFileName);
+                using (WebClient Client = new WebClient())
+                {
+                    Client.DownloadFile(new System.Uri(string.Format(@"{0}{1}", CatalogosSATWebFolder, CatalogoExcelFileName)), ExcelFileName);
+                }
                 return true;
             }
             catch (Exception)
