@@ -169,12 +169,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     if (ds != null && ds.Tables.Contains("DoctoRelacionado") && ds.Tables["DoctoRelacionado"].Rows.Count > 0)
                     {
                         {
+                            ld = new List<CLS_DoctoRelacionado>();
                             foreach (DataRow docto in ds.Tables["DoctoRelacionado"].Rows) // for each de doctos
                             {
                                 // Only related documents whose generated Pago_Id equals this
                                 // payment's Pago_Id belong to it.
                                 if (docto["Pago_Id"].ToString() == pago["Pago_Id"].ToString())
                                 {
+                                    d = new CLS_DoctoRelacionado();
                                     if (ds.Tables["DoctoRelacionado"].Columns.Contains("IdDocumento"))
                                     {
                                         d.IdDocumento = docto["IdDocumento"].ToString();
@@ -233,6 +235,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             // Tax blocks are linked to a payment through Pago_Id in the same way.
                             if (imp["Pago_Id"].ToString() == pago["Pago_Id"].ToString())
                             {
+                                I = new CLS_Impuestos();
                                 if (ds.Tables["Impuestos"].Columns.Contains("TotalImpuestosRetenidos"))
                                 {
                                     I.TotalImpuestosRetenidos = imp["TotalImpuestosRetenidos"].ToString() == "" ? "0" : imp["TotalImpuestosRetenidos"].ToString();
@@ -261,6 +264,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                 {
                                                     if (sret["Retenciones_Id"].ToString() == ret["Retenciones_Id"].ToString())
                                                     {
+                                                        r = new CLS_Retencion();
                                                         if (ds.Tables["Retencion"].Columns.Contains("Impuesto"))
                                                         {
                                                             r.Impuesto = sret["Impuesto"].ToString();
@@ -296,6 +300,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                 {
                                                     if (dtra["Traslados_Id"].ToString() == tra["Traslados_Id"].ToString())
                                                     {
+                                                        t = new CLS_Traslado();
                                                         if (ds.Tables["Traslado"].Columns.Contains("Impuesto"))
                                                         {
                                                             t.Impuesto = dtra["Impuesto"].ToString();
@@ -321,8 +326,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         // fin del ds del Traslado
                                     }
                                 }
+                                L.Add(I);
                             }
-                            L.Add(I);
                             pg.Impuestos = L;
                         }
                     }
@@ -418,6 +423,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                     Emisor.Curp = hj.Value;
                                 }
                             }
+                            Comercio.Emisor = Emisor;
                             // Only the direct child named cce11:Domicilio supplies the address.
                             // Other children are ignored.
                             foreach (XmlNode item3 in item2.ChildNodes)
@@ -522,6 +528,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         break;
                                 }
                             }
+                            Comercio.Receptor = Receptor;
                             foreach (XmlNode item6 in item5.ChildNodes)
                             {
                                 if (item6.Name == "cce11:Domicilio")
@@ -593,6 +600,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         break;
                                 }
                             }
+                            Comercio.Destinatario = Destinatario;
                             foreach (XmlNode item8 in item7.ChildNodes)
                             {
                                 if (item8.Name == "cce11:Domicilio")
@@ -679,6 +687,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             {
                                 if (item10.Name == "cce11:DescripcionesEspecificas")
                                 {
+                                    DZE = new CLS_DescripcionEspecifica();
                                     foreach (XmlAttribute dEs in item10.Attributes)
                                     {
                                         string dEs2 = dEs.Name.ToLower() ?? "";
