@@ -202,9 +202,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             infocfdi.FechaIniSAT = Convert.ToString(row[fieldName.FechaIniSAT]);
                         }
 
-                        if (row[fieldName.FechaCancelacion] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[fieldName.FechaCancelacion])))
+                        if (row[fieldName.FechaUltSAT] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[fieldName.FechaUltSAT])))
                         {
-                            infocfdi.FechaUltSAT = Convert.ToString(row[fieldName.FechaCancelacion]);
+                            infocfdi.FechaUltSAT = Convert.ToString(row[fieldName.FechaUltSAT]);
                         }
 
                         if (row[fieldName.MontoPago] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row[fieldName.MontoPago])))
@@ -435,9 +435,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         {
                             infocfdi.FechaIniSAT = row["FechaIniSAT"].ToString();
                         }
-                        if (row["FechaCancelacionSAT"] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row["FechaCancelacionSAT"])))
+                        if (row["FechaUltSAT"] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row["FechaUltSAT"])))
                         {
-                            infocfdi.FechaUltSAT = row["FechaCancelacionSAT"].ToString();
+                            infocfdi.FechaUltSAT = row["FechaUltSAT"].ToString();
                         }
                         if (row["MontoPagoSAT"] != DBNull.Value && !string.IsNullOrWhiteSpace(Convert.ToString(row["MontoPagoSAT"])))
                         {
