@@ -197,10 +197,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         /// <param name="data">DataTable con la informacion de los metadatos</param>
         public DataTable ImportMetadata(DataTable data)
         {
+            SqlConnection cnection = null;
             try
             {
                 //Conecta con SP Directo
-                SqlConnection cnection = new SqlConnection(ConnectionString);
+                cnection = new SqlConnection(ConnectionString);
                 cnection.Open();
 
                 //Generar nombre de tabla temporal.
@@ -228,6 +229,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 {
                     if (!string.IsNullOrEmpty((resultado.Rows[0]["ERRORMESSAGE"].ToString())))
                     {
+                        throw new Exception(resultado.Rows[0]["ERRORMESSAGE"].ToString());
                     }
                 }
                 //Cerrar conexiones;
@@ -238,6 +240,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             catch (Exception ex)
             {
                 throw new Exception("ImportMetadata: " + ex.Message);
+            }
+            finally
+            {
+                if (cnection != null) cnection.Dispose();
             }
         }
         /// <summary>
