@@ -136,12 +136,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         /// </summary>
         public DataTable ImportMetadata(DataTable data)
         {
+            SqlConnection connection = null;
             try
             {
                 // One connection is opened here and passed by reference to every later step. A '#'
                 // table exists only for the session that created it, so the create, the bulk copy
                 // and the procedure must all run on this same connection.
-                SqlConnection connection = new SqlConnection(ConnectionString);
+                connection = new SqlConnection(ConnectionString);
                 connection.Open();
                 // The name varies only by the current millisecond (0 to 999), so two imports in
                 // the same millisecond would get the same name. Because the table is
@@ -184,6 +185,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 if (DataTableResult != null && DataTableResult.Rows.Count > 0)
                 {
                     string ErrorMessage = DataTableResult.Rows[0]["ERRORMESSAGE"].ToString();
+                    if (!string.IsNullOrEmpty(ErrorMessage))
+                    {
+                        throw new Exception(ErrorMessage);
+                    }
                 }
                 connection.Close();
                 if (connection != null)
@@ -194,6 +199,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             }
             catch (Exception ex)
             {
+                if (connection != null)
+                {
+                    connection.Dispose();
+                }
                 throw new Exception("ImportMetadata: " + ex.Message);
             }
 
