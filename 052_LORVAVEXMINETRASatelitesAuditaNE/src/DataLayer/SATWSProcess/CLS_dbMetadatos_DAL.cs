@@ -145,7 +145,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 //CREATE THE TEMP TABLE
                 CreateDataTableTemp(TableNameTemp);
                 //FILTER THE DATATABLE BY RANGE DATE
-                DataTable dt = tablaTemporal.Select("FechaEmision  >= #" + StartDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + EndDate.ToString("MM/dd/yyyy 23:59:59") + "#").CopyToDataTable();
+                DataRow[] Rows = tablaTemporal.Select("FechaEmision  >= #" + StartDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + EndDate.ToString("MM/dd/yyyy 23:59:59") + "#");
+                // CopyToDataTable throws on no rows, so an empty range drops the staging table and ends.
+                if (Rows.Length == 0)
+                {
+                    DropTableTemp(TableNameTemp);
+                    return;
+                }
+                DataTable dt = Rows.CopyToDataTable();
                 // The source table has a "No" column; it is removed before the copy and only the
                 // mapped columns are sent.
                 dt.Columns.Remove("No");
@@ -176,7 +183,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // Rows already stored for the range are snapshotted into a physical table that is
                 // dropped on both the success and the failure path; if it survives a failed run,
                 // the next SELECT INTO fails because the table already exists.
-                sql += " select * into dbMDTemp from dbMetaDatos WHERE CONVERT(DATE, FechaEmision) between '" + StartDate.ToString("MM/dd/yyyy") + "' and '" + EndDate.ToString("MM/dd/yyyy") + "'";
+                sql += " select * into dbMDTemp from dbMetaDatos WHERE CONVERT(DATE, FechaEmision) between '" + StartDate.ToString("yyyyMMdd") + "' and '" + EndDate.ToString("yyyyMMdd") + "'";
                 sql += "insert into dbMetaDatos (UUID,RFCEmisor,NombreEmisor,RfcReceptor,NombreReceptor,RfcPac,FechaEmision,FechaCertificacionSat,Monto,EfectoComprobante,Estatus,fechacancelacion) ";
                 sql += "select Tm.UUID,Tm.RFCEmisor,Tm.NombreEmisor,Tm.RfcReceptor,Tm.NombreReceptor,Tm.RfcPac,Tm.FechaEmision,Tm.FechaCertificacionSat,Tm.Monto,Tm.EfectoComprobante,Tm.Estatus,Tm.fechacancelacion from dbMDTemp M ";
                 // The right join with the M.UUID IS NULL filter keeps only incoming rows whose
@@ -194,9 +201,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 sql += " ";
                 sql += " ROLLBACK TRANSACTION [Tran1] ";
                 sql += " drop table dbMDTemp ";
-                // On failure the staging table is dropped here as well, so the DropTableTemp call
-                // in InsertBulk would then fail on a missing table.
+                // On failure the staging table is dropped here as well, and the original error is
+                // raised again, so InsertBulk skips its DropTableTemp call and reports the cause.
                 sql = sql + " drop table " + nameTable + " ";
+                sql += " ;THROW; ";
                 sql += " ";
                 sql += " END CATCH   ";
                 sql += " ";
