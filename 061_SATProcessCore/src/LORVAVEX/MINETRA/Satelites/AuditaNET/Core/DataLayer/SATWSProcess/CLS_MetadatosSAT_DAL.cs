@@ -268,9 +268,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     default: throw new Exception("Tipo de comprobante no valido.");
                 }
 
-                // BETWEEN includes both ends. The dates are written using DateTime's default
-                // ToString, so the text follows the current culture.
-                Query += string.Format("AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial, FechaFinal);
+                // BETWEEN includes both ends. The dates are written in the sortable "s" format,
+                // so the text does not depend on the current culture.
+                Query += string.Format("AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial.ToString("s"), FechaFinal.ToString("s"));
 
                 DataTable Data = SqlHelper.ExecuteDatatable(Query, ConnectionString);
 
@@ -518,10 +518,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 {
                     StringBuilder QuerySelect = new StringBuilder();
                     QuerySelect.AppendLine("SELECT * FROM " + nameTable + " WHERE FechaEmision >= '" + InitialDate.ToString("yyyy-MM-dd") + "'");
-                    // FechaEmision <= 'yyyy-MM-dd' compares against midnight of FinalDate, so the
-                    // SQL fetch stops at the start of that day. The per-day filters below then
-                    // work only on what was fetched.
-                    QuerySelect.AppendLine("AND FechaEmision <= '" + FinalDate.ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
+                    // FechaEmision < the day after FinalDate, so the SQL fetch keeps the whole of
+                    // that day. The per-day filters below then work only on what was fetched.
+                    QuerySelect.AppendLine("AND FechaEmision < '" + FinalDate.AddDays(1).ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
                     QuerySelect.AppendLine("ORDER BY FechaEmision");
 
 
