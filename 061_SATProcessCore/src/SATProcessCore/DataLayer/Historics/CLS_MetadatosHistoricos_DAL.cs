@@ -329,7 +329,7 @@ namespace SATProcessCore.DataLayer.Historics
                         throw new Exception("Tipo de comprobante no valido.");
                 }
                 sql += string.Format("AND M.FechaEmision BETWEEN '{0}' AND '{1}'",
-                    FechaInicial, FechaFinal);
+                    FechaInicial.ToString("s"), FechaFinal.ToString("s"));
                 var registros = SqlHelper.ExecuteDatatable(sql, ConnectionString);
                 return Convert.ToInt32(registros.Rows[0]["REGISTROS"]);
             }
@@ -494,7 +494,7 @@ namespace SATProcessCore.DataLayer.Historics
                 {
                     StringBuilder sb = new StringBuilder();
                     sb.AppendLine("SELECT * FROM " + HeaderTableName + " WHERE FechaEmision >= '" + InitialDate.ToString("yyyy-MM-dd") + "'");
-                    sb.AppendLine("AND FechaEmision <= '" + FinalDate.ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
+                    sb.AppendLine("AND FechaEmision < '" + FinalDate.AddDays(1).ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
                     sb.AppendLine("ORDER BY FechaEmision");
                     DataTable dt = SqlHelper.ExecuteDatatable(sb.ToString(), ConnectionString);
                     // When the range has no rows, the method returns an empty list and no
