@@ -375,11 +375,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         throw new Exception("Tipo de comprobante no valido.");
                 }
 
-                // The dates are inserted with the current culture's default DateTime text, time of
-                // day included. The SQL Server session has to be able to read that format. A
+                // The dates are inserted in the sortable "s" format, time of day included, so they
+                // read the same whatever the culture and the server's language. A
                 // FechaFinal at midnight excludes the rest of that day, because BETWEEN is
                 // inclusive only up to that exact instant.
-                strSQL += $"AND M.FechaEmision BETWEEN '{FechaInicial}' AND '{FechaFinal}'";
+                strSQL += $"AND M.FechaEmision BETWEEN '{FechaInicial:s}' AND '{FechaFinal:s}'";
 
                 return System.Convert.ToInt32(SqlHelper.ExecuteDatatable(strSQL, ConnectionString).Rows[0]["REGISTROS"]);
 
@@ -401,9 +401,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             try
             {
                 string MetadataTable = MaestraDal.GetHeaderTableName(BookName);
-                // Estatus is compared with 0, and FechaFinal is a bare date, so rows later on the
-                // final day are excluded.
-                return SqlHelper.ExecuteDatatable("SELECT * FROM " + MetadataTable + " WHERE Estatus = 0 AND FechaEmision BETWEEN '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND '" + FechaFinal.ToString("yyyy-MM-dd") + "'", ConnectionString);
+                // Estatus is compared with 0, deleted rows are skipped, and the range ends before
+                // the day after FechaFinal, so the whole final day is included.
+                return SqlHelper.ExecuteDatatable("SELECT * FROM " + MetadataTable + " WHERE Estatus = 0 AND NUM_DOC > 0 AND FechaEmision >= '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND FechaEmision < '" + FechaFinal.AddDays(1).ToString("yyyy-MM-dd") + "'", ConnectionString);
             }
             catch (Exception)
             {
@@ -541,11 +541,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 {
                     StringBuilder strComandoSQL = new StringBuilder();
 
-                    // Unlike the date-range lists, the upper bound here is "<= FinalDate" with no
-                    // time part. This compares as midnight, so rows later on the final day are not
-                    // loaded, and every count for that day comes out as 0.
+                    // Like the date-range lists, the upper bound here is "<" the day after
+                    // FinalDate, so every row on the final day is loaded.
                     strComandoSQL.AppendLine("SELECT * FROM " + MetadatosTableName + " WHERE FechaEmision >= '" + InitialDate.ToString("yyyy-MM-dd") + "'");
-                    strComandoSQL.AppendLine("AND FechaEmision <= '" + FinalDate.ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
+                    strComandoSQL.AppendLine("AND FechaEmision < '" + FinalDate.AddDays(1).ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
                     strComandoSQL.AppendLine("ORDER BY FechaEmision");
 
                     DataTable MetadatosTable = SqlHelper.ExecuteDatatable
