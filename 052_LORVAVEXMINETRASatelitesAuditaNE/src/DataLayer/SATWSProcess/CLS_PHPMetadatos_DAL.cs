@@ -337,11 +337,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         // are accepted. Any other value is rejected before a query runs.
                         throw new Exception( "Tipo de comprobante no valido." );
                 }
-                // The dates go into the SQL text through DateTime.ToString() with no format, so
-                // the literal depends on the thread culture. SQL Server has to parse it under its
-                // own date settings. With a date-only FechaFinal, only rows at midnight that day
-                // are counted.
-                QueryString += string.Format( "AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial, FechaFinal );
+                // The dates go into the SQL text in the sortable "s" format, so the literal reads
+                // the same whatever the thread culture and the server's date settings. With a
+                // date-only FechaFinal, only rows at midnight that day are counted.
+                QueryString += string.Format( "AND M.FechaEmision BETWEEN '{0}' AND '{1}'", FechaInicial.ToString("s"), FechaFinal.ToString("s") );
                 
                 int Total = Convert.ToInt32(SqlHelper.ExecuteDatatable(QueryString,ConnectionString).Rows[0]["REGISTROS"]);
                 return Total;
@@ -363,10 +362,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             try
             {
                 string BookPHPMetadatos = MaestraDal.GetHeaderTableName(BookName);
-                // Estatus = 0 selects the cancelled records. The dates are cut to yyyy-MM-dd, so
-                // rows later than midnight on FechaFinal are left out. Soft-deleted rows (negative
-                // NUM_DOC) are not filtered and are returned too.
-                DataTable MetadataTable = SqlHelper.ExecuteDatatable("SELECT * FROM " + BookPHPMetadatos + " WHERE Estatus = 0 AND FechaEmision BETWEEN '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND '" + FechaFinal.ToString("yyyy-MM-dd") + "'", ConnectionString);
+                // Estatus = 0 selects the cancelled records. The range ends before the day after
+                // FechaFinal, so the whole last day is included. Soft-deleted rows (negative
+                // NUM_DOC) are left out.
+                DataTable MetadataTable = SqlHelper.ExecuteDatatable("SELECT * FROM " + BookPHPMetadatos + " WHERE Estatus = 0 AND NUM_DOC > 0 AND FechaEmision >= '" + FechaInicial.ToString("yyyy-MM-dd") + "' AND FechaEmision < '" + FechaFinal.AddDays(1).ToString("yyyy-MM-dd") + "'", ConnectionString);
                 return MetadataTable;
             }
             catch( Exception )
@@ -497,11 +496,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 if( !string.IsNullOrEmpty(BookPHPMetadatos) )
                 {
                     StringBuilder query = new StringBuilder();
-                    // Both bounds are dates without a time, so "<=" FinalDate keeps only rows at
-                    // exactly midnight on that day. Later rows that day are not loaded, and the
-                    // daily Select below then under-counts the last day.
+                    // Both bounds are dates without a time, and "<" the day after FinalDate keeps
+                    // every row of that day for the daily Select below.
                     query.AppendLine("SELECT * FROM " + BookPHPMetadatos + " WHERE FechaEmision >= '" + InitialDate.ToString("yyyy-MM-dd") + "'");
-                    query.AppendLine("AND FechaEmision <= '" + FinalDate.ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
+                    query.AppendLine("AND FechaEmision < '" + FinalDate.AddDays(1).ToString("yyyy-MM-dd") + "' AND NUM_DOC > 0");
                     query.AppendLine("ORDER BY FechaEmision");
 
                     DataTable Starttbl = SqlHelper.ExecuteDatatable(query.ToString(), ConnectionString);
