@@ -106,10 +106,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 								}
 							}
 
-							// This block sits inside the perception loop, so one "J" row is added
-							// for every perception, not once per complement. With three
-							// perceptions, three identical J rows appear.
-							if (Nomina.Percepciones.JubilacionPensionRetiro != null)
+							// This block sits inside the perception loop, so the "J" row is added
+							// only while handling the first perception, once per complement.
+							if (Nomina.Percepciones.JubilacionPensionRetiro != null && ReferenceEquals(Percepcion, Nomina.Percepciones.Percepciones[0]))
 							{
 								DataRow JubilacionrowItem = NominaRow.NewRow();
 								JubilacionrowItem = FillRowInfoNomina12(Comprobante, Nomina, NominaRow.NewRow(), UUID);
@@ -124,8 +123,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 							}
 
 							// Same placement as the retirement block: one "S" row is added per
-							// perception while SeparacionIndemnizacion is present.
-							if (Nomina.Percepciones.SeparacionIndemnizacion != null)
+							// complement, while handling the first perception.
+							if (Nomina.Percepciones.SeparacionIndemnizacion != null && ReferenceEquals(Percepcion, Nomina.Percepciones.Percepciones[0]))
 							{
 								DataRow SepracionIndemnowItem = NominaRow.NewRow();
 								SepracionIndemnowItem = FillRowInfoNomina12(Comprobante, Nomina, NominaRow.NewRow(), UUID);
