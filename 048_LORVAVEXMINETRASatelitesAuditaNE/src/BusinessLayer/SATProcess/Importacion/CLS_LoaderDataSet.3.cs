@@ -111,8 +111,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         string claveNomina = Nomina.Rows[0]["ClaveNomina"] != null && Nomina.Rows[0]["ClaveNomina"] != DBNull.Value ? Nomina.Rows[0]["ClaveNomina"].ToString() : string.Empty;
                         string tipoNomina = Nomina.Rows[0]["TipoNomina"] != null && Nomina.Rows[0]["TipoNomina"] != DBNull.Value ? Nomina.Rows[0]["TipoNomina"].ToString() : string.Empty;
 
-                        // hijo starts at 0 and is not changed in this method, so this rewrite only
-                        // runs if that changes. When it runs, it appends hijo to the dash-free
+                        // hijo starts at 0 and advances once per payroll table, so this rewrite
+                        // runs for every table after the first. It appends hijo to the dash-free
                         // UUID found inside claveNomina.
                         if (hijo > 0)
                         {
@@ -301,6 +301,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         // Joins advances once per payroll table, not per line. Every table after
                         // the first therefore gets the next UUID suffix.
                         Joins++;
+                        hijo++;
                     }
                 }
 
