@@ -41,20 +41,20 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         N.TipoNomina = Ds.Tables["Nomina"].Rows[0]["TipoNomina"].ToString();
                     }
                     // Numeric columns are skipped when null, but a non-null value that is not a
-                    // valid decimal in the current culture makes Convert.ToDecimal throw and
-                    // aborts the whole import. For example, "1234.56" reads as 1234.56 under a
-                    // culture that uses a period as decimal separator.
+                    // valid decimal makes Convert.ToDecimal throw and aborts the whole import. The
+                    // totals are read with the invariant culture, as the XML writes them, so
+                    // "1234.56" reads as 1234.56 under any culture.
                     if (Ds.Tables["Nomina"].Columns.Contains("TotalPercepciones") && Ds.Tables["Nomina"].Rows[0]["TotalPercepciones"] != DBNull.Value)
                     {
-                        N.TotalPercepciones = Convert.ToDecimal(Ds.Tables["Nomina"].Rows[0]["TotalPercepciones"].ToString());
+                        N.TotalPercepciones = Convert.ToDecimal(Ds.Tables["Nomina"].Rows[0]["TotalPercepciones"].ToString(), System.Globalization.CultureInfo.InvariantCulture);
                     }
                     if (Ds.Tables["Nomina"].Columns.Contains("TotalDeducciones") && Ds.Tables["Nomina"].Rows[0]["TotalDeducciones"] != DBNull.Value)
                     {
-                        N.TotalDeducciones = Convert.ToDecimal(Ds.Tables["Nomina"].Rows[0]["TotalDeducciones"].ToString());
+                        N.TotalDeducciones = Convert.ToDecimal(Ds.Tables["Nomina"].Rows[0]["TotalDeducciones"].ToString(), System.Globalization.CultureInfo.InvariantCulture);
                     }
                     if (Ds.Tables["Nomina"].Columns.Contains("TotalOtrosPagos") && Ds.Tables["Nomina"].Rows[0]["TotalOtrosPagos"] != DBNull.Value)
                     {
-                        N.TotalOtrosPagos = Convert.ToDecimal(Ds.Tables["Nomina"].Rows[0]["TotalOtrosPagos"].ToString());
+                        N.TotalOtrosPagos = Convert.ToDecimal(Ds.Tables["Nomina"].Rows[0]["TotalOtrosPagos"].ToString(), System.Globalization.CultureInfo.InvariantCulture);
                     }
                     if (Ds.Tables["Nomina"].Columns.Contains("NumDiasPagados") && Ds.Tables["Nomina"].Rows[0]["NumDiasPagados"] != DBNull.Value)
                     {
@@ -178,14 +178,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             {
                                 otropago.Importe = Convert.ToDecimal(row["Importe"].ToString());
                             }
-                            // The subsidy table is not linked to the current other-payment row.
-                            // Every row of "SubsidioAlEmpleo" is walked for each payment, and each
-                            // new entity overwrites the previous one. In the end every payment
-                            // carries the subsidy built from the last row, and if the table has
-                            // rows, every payment gets a subsidy object.
+                            // Only the "SubsidioAlEmpleo" rows nested under this other-payment
+                            // row are walked, and each new entity overwrites the previous one.
                             if (Ds.Tables.Contains("SubsidioAlEmpleo"))
                             {
-                                foreach (DataRow item in Ds.Tables["SubsidioAlEmpleo"].Rows)
+                                foreach (DataRow item in row.GetChildRows("OtroPago_SubsidioAlEmpleo"))
                                 {
                                     SubsidioAlEmpleoEntity Subsi = new SubsidioAlEmpleoEntity();
                                     if (Ds.Tables["SubsidioAlEmpleo"].Columns.Contains("SubsidioCausado") && item["SubsidioCausado"] != DBNull.Value)
@@ -195,12 +192,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                     otropago.SubsidioAlEmpleo = Subsi;
                                 }
                             }
-                            // The same applies to balance compensation: each payment ends up with
-                            // the entity built from the last "CompensacionSaldosAFavor" row,
-                            // whether or not that row belongs to it.
+                            // The same applies to balance compensation: each payment gets only the
+                            // "CompensacionSaldosAFavor" rows nested under it.
                             if (Ds.Tables.Contains("CompensacionSaldosAFavor"))
                             {
-                                foreach (DataRow item in Ds.Tables["CompensacionSaldosAFavor"].Rows)
+                                foreach (DataRow item in row.GetChildRows("OtroPago_CompensacionSaldosAFavor"))
                                 {
                                     CompensacionSaldosAFavorEntity Compensa = new CompensacionSaldosAFavorEntity();
                                     if (Ds.Tables["CompensacionSaldosAFavor"].Columns.Contains("SaldoAFavor") && item["SaldoAFavor"] != DBNull.Value)
