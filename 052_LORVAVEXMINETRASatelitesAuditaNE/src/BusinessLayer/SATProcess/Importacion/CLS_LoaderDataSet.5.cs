@@ -366,13 +366,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                 otroPago.Importe = Convert.ToDecimal(otroPagoRow["Importe"].ToString());
 
 
-                            // Every OtroPago receives the subsidy and compensation rows, not just
-                            // the one that owns them. When there are several rows, the last one
-                            // overwrites the earlier ones. Two OtroPago entries therefore share
-                            // the same SubsidioAlEmpleo value.
+                            // Each OtroPago receives only the subsidy and compensation rows nested
+                            // under it. When there are several rows, the last one overwrites the
+                            // earlier ones.
                             if (Ds.Tables.Contains("SubsidioAlEmpleo"))
                             {
-                                foreach (DataRow suRow in Ds.Tables["SubsidioAlEmpleo"].Rows)
+                                foreach (DataRow suRow in otroPagoRow.GetChildRows("OtroPago_SubsidioAlEmpleo"))
                                 {
                                     SubsidioAlEmpleoEntity sa = new SubsidioAlEmpleoEntity();
                                     if (Ds.Tables["SubsidioAlEmpleo"].Columns.Contains("SubsidioCausado") && suRow["SubsidioCausado"] != DBNull.Value)
@@ -385,7 +384,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 
                             if (Ds.Tables.Contains("CompensacionSaldosAFavor"))
                             {
-                                foreach (DataRow csRow in Ds.Tables["CompensacionSaldosAFavor"].Rows)
+                                foreach (DataRow csRow in otroPagoRow.GetChildRows("OtroPago_CompensacionSaldosAFavor"))
                                 {
                                     CompensacionSaldosAFavorEntity cs = new CompensacionSaldosAFavorEntity();
 
