@@ -106,13 +106,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                     item_Nomina12Comp_OtroPago.Concepto = dr["Concepto"].ToString();
                                 if (Ds.Tables["OtroPago"].Columns.Contains("Importe") && dr["Importe"] != DBNull.Value)
                                     item_Nomina12Comp_OtroPago.Importe = Convert.ToDecimal(dr["Importe"].ToString());
-                                // Each OtroPago takes its subsidy from the SubsidioAlEmpleo table,
-                                // not from a row linked to it. After the loop only the last row's
-                                // value remains, and every OtroPago gets that same value.
+                                // Each OtroPago takes its subsidy only from the SubsidioAlEmpleo
+                                // rows nested under it. After the loop the last one's value remains.
                                 if (Ds.Tables.Contains("SubsidioAlEmpleo"))
                                 {
 
-                                    foreach (DataRow dr1 in Ds.Tables["SubsidioAlEmpleo"].Rows)
+                                    foreach (DataRow dr1 in dr.GetChildRows("OtroPago_SubsidioAlEmpleo"))
                                     {
                                         CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity item_Nomina12Comp_SubsidioAlEmpleo = new CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity();
                                         if (Ds.Tables["SubsidioAlEmpleo"].Columns.Contains("SubsidioCausado") && dr1["SubsidioCausado"] != DBNull.Value)
@@ -121,11 +120,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                     }
                                 }
                                 // Works the same way as SubsidioAlEmpleo. The last
-                                // CompensacionSaldosAFavor row is the one kept, and it is shared
-                                // by every OtroPago.
+                                // CompensacionSaldosAFavor row nested under this OtroPago is kept.
                                 if (Ds.Tables.Contains("CompensacionSaldosAFavor"))
                                 {
-                                    foreach (DataRow dr1 in Ds.Tables["CompensacionSaldosAFavor"].Rows)
+                                    foreach (DataRow dr1 in dr.GetChildRows("OtroPago_CompensacionSaldosAFavor"))
                                     {
                                         CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity item_Nomina12Comp_CompensacionSaldosAFavor = new CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity();
                                         if (Ds.Tables["CompensacionSaldosAFavor"].Columns.Contains("SaldoAFavor") && dr1["SaldoAFavor"] != DBNull.Value)
@@ -586,7 +584,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             {
                 Comprobante.LoadXml(XmlContent);
             }
-            catch (Exception) { }
+            catch (Exception) { throw; }
             try
             {
                 XmlNodeList nodoEstadoCuentaCombustible;
@@ -641,7 +639,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     fila.Table.Rows.Add(fila);
                 }
             }
-            catch (Exception) { }
+            catch (Exception) { throw; }
         }        
         #endregion Registro de Estados de Cuenta de Combustible
 
