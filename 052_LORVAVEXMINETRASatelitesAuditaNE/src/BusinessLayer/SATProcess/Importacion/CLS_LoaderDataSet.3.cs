@@ -188,12 +188,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                             receptorEntity.Banco = xmlAttribute.Value; break;
                                         case "cuentabancaria":
                                             receptorEntity.CuentaBancaria = xmlAttribute.Value; break;
-                                        // Salary values go through the same culture-dependent
-                                        // decimal parse as the totals above.
+                                        // Salary values are parsed with the invariant culture,
+                                        // as the XML writes them.
                                         case "salariobasecotapor":
-                                            receptorEntity.SalarioBaseCotApor = Convert.ToDecimal(xmlAttribute.Value); break;
+                                            receptorEntity.SalarioBaseCotApor = Convert.ToDecimal(xmlAttribute.Value, System.Globalization.CultureInfo.InvariantCulture); break;
                                         case "salariodiariointegrado":
-                                            receptorEntity.SalarioDiarioIntegrado = Convert.ToDecimal(xmlAttribute.Value); break;
+                                            receptorEntity.SalarioDiarioIntegrado = Convert.ToDecimal(xmlAttribute.Value, System.Globalization.CultureInfo.InvariantCulture); break;
                                         case "claveentfed":
                                             receptorEntity.ClaveEntFed = xmlAttribute.Value; break;
                                     }
