@@ -554,9 +554,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                         if (child.HasChildNodes)
                                         {
                                             infoImpuestos.Retenciones = new List<CLS_Retencion>();
-                                            foreach (XmlNode node2 in child.ChildNodes)
+                                            foreach (XmlNode node2 in ((XmlElement)child).GetElementsByTagName(prefijo + "Retencion"))
                                             {
-                                                if (child.Name == prefijo + "Retencion")
+                                                if (node2.Name == prefijo + "Retencion")
                                                 {
                                                     CLS_RetencionSATInfo infoRetencion = new CLS_RetencionSATInfo();
 
@@ -598,9 +598,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                         if (child.HasChildNodes)
                                         {
                                             infoImpuestos.Traslados = new List<CLS_Traslado>();
-                                            foreach (XmlNode node2 in child.ChildNodes)
+                                            foreach (XmlNode node2 in ((XmlElement)child).GetElementsByTagName(prefijo + "Traslado"))
                                             {
-                                                if (child.Name == prefijo + "Traslado")
+                                                if (node2.Name == prefijo + "Traslado")
                                                 {
                                                     CLS_TrasladoSATInfo infoTraslado = new CLS_TrasladoSATInfo();
 
