@@ -489,7 +489,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             }
 
                             //Ingresa la funcion recursivamente.
-                            RemoveRowTablesBulk(NUM_DOC, Convert.ToInt32(drgCompEncb[0]["NUM_DOC"]), LevelOfRemove == 11 || LevelOfRemove == 10 ? 9 : LevelOfRemove - 1, true);
+                            RemoveRowTablesBulk(NUM_DOC, drgCompEncb != null && drgCompEncb.Length > 0 ? Convert.ToInt32(drgCompEncb[0]["NUM_DOC"]) : 0, LevelOfRemove == 11 || LevelOfRemove == 10 ? 9 : LevelOfRemove - 1, true);
                         }
                     }
                     #endregion
