@@ -620,13 +620,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         //Valida que el nodo tenga hijos
                         if (xmlNode != null && xmlNode.ChildNodes != null && xmlNode.ChildNodes.Count > 0)
                         {
-                            foreach (XmlNode node in xml.ChildNodes)
+                            foreach (XmlNode node in xmlNode.ChildNodes)
                             {
                                 //Valida si el Nodo se llama Addenda
-                                if (xmlNode.Name.Contains("Addenda") && xmlNode.HasChildNodes)
+                                if (node.Name.Contains("Addenda") && node.HasChildNodes)
                                 {
                                     //Retorna el Nodo de Addenda
-                                    return xmlNode;
+                                    return node;
                                 }
                             }
                         }
@@ -703,10 +703,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     {
                         foreach (XmlNode node in iNode.ChildNodes)
                         {
-                            // The pattern has a space after "cfdi:", and element names cannot
-                            // contain one. So this branch never matches, and concept complements
-                            // are not removed.
-                            if (node.Name.ToString().ToUpper().Contains("cfdi: Concepto".ToUpper()))
+                            if (node.Name.ToString().ToUpper().Contains("cfdi:Concepto".ToUpper()))
                             {
                                 foreach (XmlNode item in node.ChildNodes)
                                 {
