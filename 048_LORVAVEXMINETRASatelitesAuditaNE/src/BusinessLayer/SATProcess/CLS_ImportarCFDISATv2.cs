@@ -191,7 +191,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             {
                 var gMaestraBal = new CLS_gMaestraSAT_BAL();
 
-                var _gMasterDAL = new CLS_gMaestraSAT_DAL();
+                var _gMasterDAL = new CLS_gMaestraSAT_DAL() { ConnectionString = ConnectionString };
 
                 var GeneralConfigInfo = ConfGeneralBAL.GetGeneralConfigInfo();
                 // Only the default relative folder is anchored to the current directory. A
@@ -470,7 +470,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             // additional catalogues are written. A failure in the catalogues
                             // therefore does not roll the invoices back.
                             ImportBulk(gDataSetXML, solicitud.Overwrite, ConnectionString);
-                            ImportBooksAdicionales(eImportClass.GetDsAditionals(), ConnectionString);
+                            Mssg += ImportBooksAdicionales(eImportClass.GetDsAditionals(), ConnectionString);
                             return gDataSetXML.Tables["ResumeImport"];
                         });
 
@@ -1022,13 +1022,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         /// Loads each additional catalogue listed in AditionalBooksMaster, each on its own
         /// connection. The data goes into a temporary table, and SP_BulkInsertToTables then merges
         /// it. Errors from each book are joined with "|". An exception outside the per-book
-        /// handling returns an empty string.
+        /// handling is added to the returned text.
         /// </summary>
         public string ImportBooksAdicionales(DataSet _dsAditionals, string ConnectionString)
         {
+            string Mssg = string.Empty;
             try
             {
-                string Mssg = string.Empty;
                 if (_dsAditionals != null && _dsAditionals.Tables != null && _dsAditionals.Tables.Count > 0 && _dsAditionals.Tables["AditionalBooksMaster"] != null)
                 {
                     SqlConnection connection;
@@ -1036,8 +1036,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                     {
                         // Books with no rows are skipped, and neither a table nor a connection is
                         // created for them. If the book named in the master row has no table in
-                        // the data set, this line throws and the outer catch returns an empty
-                        // string.
+                        // the data set, this line throws and the outer catch returns its
+                        // message.
                         if (_dsAditionals.Tables[BookAdicional["Book"].ToString()].Rows?.Count > 0)
                         {
                             connection = new SqlConnection(ConnectionString);
@@ -1098,10 +1098,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                 return Mssg;
             }
-            catch
+            catch (Exception ex)
             {
+                return Mssg + ex.Message;
             }
-            return string.Empty;
         }
 
         /// <summary>
@@ -1208,7 +1208,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 {
                     // Single quotes are doubled so that values such as names with apostrophes do
                     // not break the Select filter.
-                    filtro.Add($"{colsName[i]}='{row[i].ToString().Replace("'", "''")}'");
+                    filtro.Add(row[i] == DBNull.Value ? $"{colsName[i]} IS NULL" : $"{colsName[i]}='{row[i].ToString().Replace("'", "''")}'");
                 }
                 newDT.ImportRow(dt.Select(string.Join(" AND ", filtro))[0]);
             }
