@@ -134,7 +134,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             {
                 var dataGMSAT = new CLS_gMaestraSAT_BAL();
 
-                var _gMaestraDAL = new CLS_gMaestraSAT_DAL();
+                var _gMaestraDAL = new CLS_gMaestraSAT_DAL() { ConnectionString = ConnectionString };
                 
                 var Configuration = ConfGeneralBAL.GetGeneralConfigInfo();
                 // The stored default folder is relative, so it is resolved against the current
@@ -431,8 +431,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             ImportBulk(dsEnd, solicitud.Overwrite, ConnectionString);
 
                             // Catalogs are filled after the batch commit. Errors returned by
-                            // ImportBooksAdicionales are ignored here.
-                            ImportBooksAdicionales(dsToImport.GetDsAditionals(), ConnectionString);
+                            // ImportBooksAdicionales are added to the import's errors.
+                            errors += ImportBooksAdicionales(dsToImport.GetDsAditionals(), ConnectionString);
 
                             return dsEnd.Tables["ResumeImport"];
                         });
@@ -1069,9 +1069,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         }
         public string ImportBooksAdicionales(DataSet _dsAditionals, string ConnectionString)
         {
+            var errors = string.Empty;
             try
             {
-                var errors = string.Empty;
                 if (_dsAditionals != null && _dsAditionals.Tables != null && _dsAditionals.Tables.Count > 0 && _dsAditionals.Tables["AditionalBooksMaster"] != null)
                 {
                     foreach (DataRow rowBook in _dsAditionals.Tables["AditionalBooksMaster"].Rows)
@@ -1117,8 +1117,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 }
                 return errors;
             }
-            catch { }
-            return string.Empty;
+            catch (Exception e) { return errors + e.Message; }
         }
         private static string EscapeSqlLiteral(string value)
         {
@@ -1206,7 +1205,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 List<string> conds = new List<string>();
                 for (int i = 0; i < colsName.Length; i++)
                 {
-                    conds.Add(string.Format("{0}='{1}'", colsName[i], row[i].ToString().Replace("'", "''")));
+                    conds.Add(row[i] == DBNull.Value ? string.Format("{0} IS NULL", colsName[i]) : string.Format("{0}='{1}'", colsName[i], row[i].ToString().Replace("'", "''")));
                 }
                 var rows = dt.Select(string.Join(" AND ", conds));
                 // rows[0] always exists because every key comes from dt itself.
