@@ -99,6 +99,21 @@ namespace AuditaNETCore.Tests
         }
 
         [Fact]
+        public void EachOtherPaymentOfAPayrollGetsOnlyItsOwnSubsidy()
+        {
+            // the 1.2 payroll as the SAT import reads it: the file's DataSet beside its 3.3 voucher
+            string path = Path.Combine(folder, "otrospagos.xml");
+            File.WriteAllText(path, Nomina33.Replace("</nomina12:Percepciones>", "</nomina12:Percepciones><nomina12:OtrosPagos>"
+                + "<nomina12:OtroPago TipoOtroPago=\"002\" Clave=\"002\" Concepto=\"Subsidio\" Importe=\"50.00\"><nomina12:SubsidioAlEmpleo SubsidioCausado=\"120.00\"/></nomina12:OtroPago>"
+                + "<nomina12:OtroPago TipoOtroPago=\"999\" Clave=\"999\" Concepto=\"Otro\" Importe=\"10.00\"/></nomina12:OtrosPagos>"));
+            DataSet ds = new DataSet();
+            ds.ReadXml(path);
+            var payroll = loader.CreateNomina12Object3_3(ds, LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(path));
+            Assert.Equal(120m, payroll.OtrosPagos[0].SubsidioAlEmpleo.SubsidioCausado);
+            Assert.Null(payroll.OtrosPagos[1].SubsidioAlEmpleo);
+        }
+
+        [Fact]
         public void AnInvoiceWithALineWithoutTaxesLoadsAllItsLines()
         {
             DataSet data = Load("factura.xml", Cfdi33);
