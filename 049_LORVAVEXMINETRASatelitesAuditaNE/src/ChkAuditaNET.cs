@@ -472,6 +472,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             catch (Exception Ex)
             {
+                if (DevExpress.XtraSplashScreen.SplashScreenManager.Default != null && DevExpress.XtraSplashScreen.SplashScreenManager.Default.IsSplashFormVisible)
+                {
+                    DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm();
+                }
+
                 // Roll back only when the connections were handed to SqlHelper. The exception is
                 // then rethrown as a plain Exception with "ExecuteAssemblyBookStructure: " before
                 // the original message, so callers see that prefix and not the original exception
@@ -1451,13 +1456,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // when an RFC has several documents with different data.
                 Query.Append("SELECT DISTINCT(GM.RFCEMISORSAT) RFCGMAESTRA, " +
                                     "MAX(GM.RAZONSOCIALEMISORSAT) RAZONSOCIALEMISORSAT, " +
-                                    "MAX(ISNULL(GCOMP.EMISORCALLESAT, '''')) EMISORCALLESAT, " +
-                                    "MAX(ISNULL(GCOMP.EMISORCOLONIASAT, '''')) EMISORCOLONIASAT, " +
-                                    "MAX(ISNULL(GCOMP.EMISORNOEXTERIORSAT, '''')) EMISORNOEXTERIORSAT, " +
-                                    "MAX(ISNULL(GCOMP.EMISORMUNICIPIOSAT, '''')) EMISORMUNICIPIOSAT, " +
-                                    "MAX(ISNULL(GCOMP.RECEPTORCODIGOPOSTALSAT, '''')) RECEPTORCODIGOPOSTALSAT, " +
-                                    "MAX(ISNULL(GCOMP.EMISORESTADOSAT, '''')) EMISORESTADOSAT, " +
-                                    "MAX(ISNULL(GCOMP.EMISORPAISSAT, '''')) EMISORPAISSAT ");
+                                    "MAX(ISNULL(GCOMP.EMISORCALLESAT, '')) EMISORCALLESAT, " +
+                                    "MAX(ISNULL(GCOMP.EMISORCOLONIASAT, '')) EMISORCOLONIASAT, " +
+                                    "MAX(ISNULL(GCOMP.EMISORNOEXTERIORSAT, '')) EMISORNOEXTERIORSAT, " +
+                                    "MAX(ISNULL(GCOMP.EMISORMUNICIPIOSAT, '')) EMISORMUNICIPIOSAT, " +
+                                    "MAX(ISNULL(GCOMP.RECEPTORCODIGOPOSTALSAT, '')) RECEPTORCODIGOPOSTALSAT, " +
+                                    "MAX(ISNULL(GCOMP.EMISORESTADOSAT, '')) EMISORESTADOSAT, " +
+                                    "MAX(ISNULL(GCOMP.EMISORPAISSAT, '')) EMISORPAISSAT ");
                 Query.Append("FROM GMAESTRASAT GM ");
                 Query.Append("INNER JOIN " + gComprobanteENC + " GCOMP ON ");
                 Query.Append("(GCOMP.IDGMAESTRASAT = GM.NUM_DOC) ");
