@@ -348,6 +348,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             catch (Exception ex)
             {
+                if (SplashScreenManager.Default != null && SplashScreenManager.Default.IsSplashFormVisible)
+                {
+                    SplashScreenManager.CloseForm();
+                }
+
                 // The rollback happens only if the shared connections were already handed to
                 // SqlHelper. Only the message of the original exception is passed on, with the
                 // method name added in front.
