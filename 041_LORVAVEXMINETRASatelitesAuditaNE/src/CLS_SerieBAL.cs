@@ -264,10 +264,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 #region Datos Aprobacion
                 //Debe estar ordenada asi siempre.
                 _Field = new CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields();
-                // ApprovalNumber sits at X 20 while ApprovalYear sits at X 5 on the same Y of 85,
-                // so the two share one row in the detail section.
-                _Field.Coord_X = 20;
-                _Field.Coord_Y = 85;
+                _Field.Coord_X = 5;
+                _Field.Coord_Y = 65;
                 _Field.Description = "Numero Aprovacion";
                 _Field.Documentation = "Numero de aprovacion SAT";
                 _Field.FieldName = "ApprovalNumber";
