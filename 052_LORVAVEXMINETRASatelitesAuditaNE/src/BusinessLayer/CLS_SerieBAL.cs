@@ -219,8 +219,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 templateFields.Add(templateField);
 
                 templateField = new CLS_Template_Fields();
-                templateField.Coord_X = 20;
-                templateField.Coord_Y = 85;
+                templateField.Coord_X = 5;
+                templateField.Coord_Y = 65;
                 templateField.Description = "Numero Aprovacion";
                 templateField.Documentation = "Numero de aprovacion SAT";
                 templateField.FieldName = "ApprovalNumber";
