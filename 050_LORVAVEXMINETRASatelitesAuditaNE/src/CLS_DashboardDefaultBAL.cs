@@ -591,13 +591,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 switch (btn)
                 {
                     case "BtnVerRPT":
-                        Resources.Reports_icon.Save(tmpResource);
+                        using (var rptIcon = Resources.Reports_icon) { rptIcon.Save(tmpResource); }
                         break;
                     case "BtnVerXML":
-                        Resources.XML_Data_2.Save(tmpResource);
+                        using (var xmlIcon = Resources.XML_Data_2) { xmlIcon.Save(tmpResource); }
                         break;
                     case "BtnSyncSAT":
-                        Resources.ImportacionDescarga.Save(tmpResource);
+                        using (var syncIcon = Resources.ImportacionDescarga) { syncIcon.Save(tmpResource); }
                         break;
                 }
                 return tmpResource;
