@@ -309,8 +309,8 @@ namespace SATProcessCore.BusinessLayer
 
         /// <summary>
         /// Creates or updates the "Ver faltantes." button on the given dashboard, so that it opens
-        /// the missing-invoices subset. It returns false when no dashboard id is given or Save
-        /// returns 0.
+        /// the missing-invoices subset. It returns false when no dashboard id is given, the subset
+        /// is missing or Save returns 0.
         /// </summary>
         public bool AddBotonesVisualesToDashboard(int DashboardId)
         {
@@ -324,6 +324,8 @@ namespace SATProcessCore.BusinessLayer
                     CLS_ButtonInfo buttonInfo = new CLS_ButtonInfo();
                     List<CLS_ButtonInfo> buttonInfos = buttonBAL.FindBy(buttonInfo);
                     var subsetinfo = GetOrCreateNotImportedCFDISubset();
+                    if (subsetinfo == null)
+                        return false;
 
                     buttonInfo = new CLS_ButtonInfo()
                     {
@@ -347,8 +349,6 @@ namespace SATProcessCore.BusinessLayer
                         buttonInfo.ProcessType = CLS_ButtonInfo.eType.ElementoDeMinetra;
                         buttonInfo.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Subconjunto;
                         buttonInfo.Description = "Permite ver los comprobantes que faltan por descargar.";
-                        // If the subset could not be created, subsetinfo is null and this line
-                        // throws; the error is then reported through the outer catch.
                         buttonInfo.OptionTypeId = Convert.ToString(subsetinfo.Id);
                         buttonInfo.Order = 1;
                         // These parameters pass the year and month selected on the dashboard into
