@@ -839,37 +839,37 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 switch (btnName.ToUpper())
                 {
                     case "BTNVERRPT":
-                        Resources.simple_report.Save(fullPath);
+                        using (var icon = Resources.simple_report) { icon.Save(fullPath); }
                         break;
                     case "BTNVERXML":
-                        Resources.simple_xml.Save(fullPath);
+                        using (var icon = Resources.simple_xml) { icon.Save(fullPath); }
                         break;
                     case "BTNVERPDF":
-                        Resources.simple_pdf.Save(fullPath);
+                        using (var icon = Resources.simple_pdf) { icon.Save(fullPath); }
                         break;
                     case "BTNSYNCSAT":
-                        Resources.ImportacionDescarga.Save(fullPath);
+                        using (var icon = Resources.ImportacionDescarga) { icon.Save(fullPath); }
                         break;
                     case "BTNEXCEL":
-                        Resources.simple_excel.Save(fullPath);
+                        using (var icon = Resources.simple_excel) { icon.Save(fullPath); }
                         break;
                     case "BTNVERXML2":
-                        Resources.xml.Save(fullPath);
+                        using (var icon = Resources.xml) { icon.Save(fullPath); }
                         break;
                     case "BTNVERPDF2":
-                        Resources.pdf_v.Save(fullPath);
+                        using (var icon = Resources.pdf_v) { icon.Save(fullPath); }
                         break;
                     case "BTNSYNCSAT2":
-                        Resources.sync.Save(fullPath);
+                        using (var icon = Resources.sync) { icon.Save(fullPath); }
                         break;
                     case "BTNEXCEL2":
-                        Resources.sheets.Save(fullPath);
+                        using (var icon = Resources.sheets) { icon.Save(fullPath); }
                         break;
                     case "BTNEXCEL3":
-                        Resources.excel_sheet.Save(fullPath);
+                        using (var icon = Resources.excel_sheet) { icon.Save(fullPath); }
                         break;
                     case "BTNIMPORTBOX":
-                        Resources.import_box.Save(fullPath);
+                        using (var icon = Resources.import_box) { icon.Save(fullPath); }
                         break;
                     default:
                         throw new Exception($"Opción {btnName} no existe como icono asignable dentro de los recursos");
