@@ -555,19 +555,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 switch (btnName.ToUpper())
                 {
                     case "BTNVERRPT":
-                        Resources.simple_report.Save(btnPath);
+                        using (var icon = Resources.simple_report) { icon.Save(btnPath); }
                         break;
                     case "BTNVERXML":
-                        Resources.simple_xml.Save(btnPath);
+                        using (var icon = Resources.simple_xml) { icon.Save(btnPath); }
                         break;
                     case "BTNVERPDF":
-                        Resources.simple_pdf.Save(btnPath);
+                        using (var icon = Resources.simple_pdf) { icon.Save(btnPath); }
                         break;
                     case "BTNSYNCSAT":
-                        Resources.ImportacionDescarga.Save(btnPath);
+                        using (var icon = Resources.ImportacionDescarga) { icon.Save(btnPath); }
                         break;
                     case "BTNEXCEL":
-                        Resources.simple_excel.Save(btnPath);
+                        using (var icon = Resources.simple_excel) { icon.Save(btnPath); }
                         break;
                     default:
                         throw new Exception("Opción " + btnName + " no existe como icono asignable dentro de los recursos");
