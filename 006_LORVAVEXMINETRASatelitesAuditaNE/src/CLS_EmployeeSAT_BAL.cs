@@ -208,8 +208,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     Directory.CreateDirectory(dir);
                 switch (btn)
                 {
-                    case "BtnVerRPT": Properties.Resources.Reports_icon.Save(File); break;
-                    case "BtnVerXML": Properties.Resources.XML_Data_2.Save(File); break;
+                    case "BtnVerRPT": using (var rptIcon = Properties.Resources.Reports_icon) { rptIcon.Save(File); } break;
+                    case "BtnVerXML": using (var xmlIcon = Properties.Resources.XML_Data_2) { xmlIcon.Save(File); } break;
                 }
                 return File;
             }
