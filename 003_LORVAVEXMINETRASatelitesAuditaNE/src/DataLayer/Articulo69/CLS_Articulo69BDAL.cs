@@ -38,29 +38,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
             return value == null ? null : value.Replace("'", "''");
         }
 
-        private static string QuoteIdentifier(string value) {
-            return value == null ? null : "[" + value.Replace("]", "]]") + "]";
-        }
-
-        private static string QuoteRfcList(string value) {
-            if (value == null) return null;
-            string[] parts = value.Split(',');
-            for (int i = 0; i < parts.Length; i++) {
-                string p = parts[i].Trim();
-                if (p.Length >= 2 && p[0] == '\'' && p[p.Length - 1] == '\'') p = p.Substring(1, p.Length - 2).Replace("''", "'");
-                parts[i] = string.Format("'{0}'", EscapeSql(p));
-            }
-            return string.Join(",", parts);
-        }
-
-        private static string ToIdList(string value) {
-            string[] parts = value.Split(',');
-            for (int i = 0; i < parts.Length; i++) {
-                parts[i] = long.Parse(parts[i].Trim()).ToString();
-            }
-            return string.Join(",", parts);
-        }
-
         /// <summary>
         /// Obtiene la lista de proveedores guardados en el libro eBook suppliers
         /// </summary>
@@ -594,7 +571,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     }
 
                 } else {
-                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", QuoteIdentifier(Campo), EscapeSql(FHAINI), EscapeSql(FHAFIN));
+                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", CLS_Articulo69DAL.QuoteIdentifier(Campo), EscapeSql(FHAINI), EscapeSql(FHAFIN));
                     if (Origen == "Todos") {
                         origen = " ";
                     } else {
@@ -713,7 +690,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                 string HeaderTableName = maestra.GetHeaderTableName(BookName);
                 List<CLS_EstatusInvestigacionInfo> investigacionInfos = new List<CLS_EstatusInvestigacionInfo>();
                 if (!string.IsNullOrEmpty(HeaderTableName)) {
-                    string sql = string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", HeaderTableName, EscapeSql(Estatus), ToIdList(ListaID));
+                    string sql = string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", HeaderTableName, EscapeSql(Estatus), CLS_Articulo69DAL.ToIdList(ListaID));
                     return Convert.ToInt32(SqlHelper.ExecuteScalar(sql, ConnectionString));
                 } else {
                     return -1;
@@ -766,7 +743,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     SQL.AppendLine("set @ID =0");
                     SQL.AppendLine("set @RFC =''");
                     SQL.AppendLine("DECLARE #ListaNegra CURSOR FOR ");
-                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and  rfc in ({1})", HeaderTableName,QuoteRfcList(ListaRFC)));
+                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and  rfc in ({1})", HeaderTableName,CLS_Articulo69DAL.QuoteSqlList(ListaRFC)));
                     SQL.AppendLine("OPEN #ListaNegra  ");
                     SQL.AppendLine("FETCH NEXT FROM #ListaNegra   ");
                     SQL.AppendLine("INTO @RFC");
@@ -921,7 +898,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     }
 
                 } else {
-                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", QuoteIdentifier(Campo), EscapeSql(FHAINI), EscapeSql(FHAFIN));
+                    campo = string.Format(" and dateadd(dd, datediff(dd, 0, {0}), 0) BETWEEN dateadd(dd, datediff(dd, 0, '{1}'), 0) and dateadd(dd, datediff(dd, 0, '{2}'), 0)", CLS_Articulo69DAL.QuoteIdentifier(Campo), EscapeSql(FHAINI), EscapeSql(FHAFIN));
                     if (Origen == "Todos") {
                         origen = " ";
                     } else {
@@ -945,7 +922,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                     SQL.AppendLine("set @ID =0");
                     SQL.AppendLine("set @RFC =''");
                     SQL.AppendLine("DECLARE #ListaNegra CURSOR FOR ");
-                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and rfc in({1}) {2} {3}", HeaderTableName, QuoteRfcList(ListaRFC), campo, origen));
+                    SQL.AppendLine(string.Format("SELECT distinct rfc from {0} where num_doc>0 and rfc in({1}) {2} {3}", HeaderTableName, CLS_Articulo69DAL.QuoteSqlList(ListaRFC), campo, origen));
                     SQL.AppendLine("OPEN #ListaNegra  ");
                     SQL.AppendLine("FETCH NEXT FROM #ListaNegra   ");
                     SQL.AppendLine("INTO @RFC");
@@ -1075,7 +1052,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                 };
                 HeaderTableName = maestra.GetHeaderTableName(BookName);
                 if (!string.IsNullOrEmpty(HeaderTableName)) {
-                    string sql = string.Format("select isnull({0}.NUM_DOC,0) as ID, ln.RFC,ln.Nombre as RazonSocial, ln.Tipo,ln.InfoSATpresunto,ln.InfoDOFpresunto, ln.InfoDesvirtuaron, ln.InfoDefinitivo, ln.FhaSATpresunto as FechaSATPresunto, ln.FhaDOFpresunto as FechaDOFPresunto,ln.FhaSATdesvirtuaron as FechaSATDesvirtuaron,ln.FhaDOFdesvirtuaron as FechaDOFDesvirtuaron, ln.FhaSATdefinitivos as FechaSATDefinitivo, ln.FhaDOFdefinitivos as FechaDOFDefinitivo, '' as EstatusInvestigacion, 'Clientes' as Origen, isnull(ln.Descargado, 0) as IsArticulo69 from ln69b as ln left join {0} on {0}.rfc = ln.rfc AND {0}.NUM_DOC > 0 WHERE ln.RFC in ({1});", HeaderTableName,QuoteRfcList(RFCs));
+                    string sql = string.Format("select isnull({0}.NUM_DOC,0) as ID, ln.RFC,ln.Nombre as RazonSocial, ln.Tipo,ln.InfoSATpresunto,ln.InfoDOFpresunto, ln.InfoDesvirtuaron, ln.InfoDefinitivo, ln.FhaSATpresunto as FechaSATPresunto, ln.FhaDOFpresunto as FechaDOFPresunto,ln.FhaSATdesvirtuaron as FechaSATDesvirtuaron,ln.FhaDOFdesvirtuaron as FechaDOFDesvirtuaron, ln.FhaSATdefinitivos as FechaSATDefinitivo, ln.FhaDOFdefinitivos as FechaDOFDefinitivo, '' as EstatusInvestigacion, 'Clientes' as Origen, isnull(ln.Descargado, 0) as IsArticulo69 from ln69b as ln left join {0} on {0}.rfc = ln.rfc AND {0}.NUM_DOC > 0 WHERE ln.RFC in ({1});", HeaderTableName,CLS_Articulo69DAL.QuoteSqlList(RFCs));
                     DataTable dt = SqlHelper.ExecuteDatatable(sql, ConnectionString);
                     if (dt != null && dt.Rows.Count > 0)
                         return dt;

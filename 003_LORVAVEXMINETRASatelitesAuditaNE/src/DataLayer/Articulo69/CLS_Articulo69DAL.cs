@@ -132,7 +132,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
         /// </summary>
         /// <param name="lista"></param>
         /// <returns></returns>
-        private static string QuoteSqlList(string lista)
+        internal static string QuoteSqlList(string lista)
         {
             // Each item is unquoted, then escaped and quoted again, so both "A,B" and "'A','B'"
             // give 'A','B'.
@@ -144,7 +144,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
         /// </summary>
         /// <param name="lista"></param>
         /// <returns></returns>
-        private static string ToIdList(string lista)
+        internal static string ToIdList(string lista)
         {
             return String.Join(",", (lista ?? String.Empty).Split(new char[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(s => Convert.ToInt64(s.Trim()).ToString()));
         }
@@ -154,7 +154,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
         /// </summary>
         /// <param name="name"></param>
         /// <returns></returns>
-        private static string QuoteIdentifier(string name)
+        internal static string QuoteIdentifier(string name)
         {
             // Removes any brackets the caller added and doubles the ']' characters inside the
             // name, so the result is always one bracketed identifier.
