@@ -179,7 +179,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             // applied and each row overwrites the previous one.
                             if (Ds.Tables.Contains("SubsidioAlEmpleo"))
                             {
-                                foreach (DataRow drSubsidio in FilasHijas(dr, Ds.Tables["SubsidioAlEmpleo"]))
+                                foreach (DataRow drSubsidio in GetChildRows(dr, "SubsidioAlEmpleo"))
                                 {
                                     SubsidioAlEmpleoEntity Subsidio = new SubsidioAlEmpleoEntity();
                                     if (Ds.Tables["SubsidioAlEmpleo"].Columns.Contains("SubsidioCausado"))
@@ -193,7 +193,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             // receives only the CompensacionSaldosAFavor rows nested under it.
                             if (Ds.Tables.Contains("CompensacionSaldosAFavor"))
                             {
-                                foreach (DataRow drCompensacionSaldosAFavor in FilasHijas(dr, Ds.Tables["CompensacionSaldosAFavor"]))
+                                foreach (DataRow drCompensacionSaldosAFavor in GetChildRows(dr, "CompensacionSaldosAFavor"))
                                 {
                                     CompensacionSaldosAFavorEntity Compensacion = new CompensacionSaldosAFavorEntity();
                                     if (Ds.Tables["CompensacionSaldosAFavor"].Columns.Contains("SaldoAFavor"))
@@ -581,20 +581,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         }
 
         
-        /// <summary>
-        /// Returns the rows of the child table nested under the given parent row. Without a
-        /// relation between both tables, all rows of the child table are returned.
-        /// </summary>
-        private DataRow[] FilasHijas(DataRow padre, DataTable hija)
-        {
-            foreach (DataRelation rel in hija.ParentRelations)
-            {
-                if (rel.ParentTable == padre.Table)
-                    return padre.GetChildRows(rel);
-            }
-            return hija.Select();
-        }
-
         /// <summary>
         /// Maps the one-letter receipt type to the lowercase word stored in the tables. This is
         /// case-insensitive, so "n" and "N" behave the same. Payroll ("N") is deliberately stored
