@@ -76,7 +76,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 }
                 if (DataTables.Count > 0)
                 {
-                    int cont1 = 0;
                     int cont2 = 1;
                     foreach (DataTable DataTable in DataTables)
                     {
@@ -93,8 +92,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         string ClaveNomina = DataTable.Rows[0]["ClaveNomina"] != DBNull.Value ? DataTable.Rows[0]["ClaveNomina"].ToString() : string.Empty;
                         string TipoNomina = DataTable.Rows[0]["TipoNomina"] != DBNull.Value ? DataTable.Rows[0]["TipoNomina"].ToString() : string.Empty;
 
-                        if (cont1 > 0)
-                            ClaveNomina = ClaveNomina.Replace(data.Tables["gMaestra"].Rows[IdMaestra - 1]["UUID"].ToString().Replace("-", ""), string.Format("{0}{1}", data.Tables["gMaestra"].Rows[IdMaestra - 1]["UUID"].ToString().Replace("-", ""), cont1.ToString()));
+                        if (cont2 > 1)
+                            ClaveNomina = ClaveNomina.Replace(data.Tables["gMaestra"].Rows[IdMaestra - 1]["UUID"].ToString().Replace("-", ""), string.Format("{0}{1}", data.Tables["gMaestra"].Rows[IdMaestra - 1]["UUID"].ToString().Replace("-", ""), (cont2 - 1).ToString()));
 
                         string FechaPago = DataTable.Rows[0]["FechaPago"] != DBNull.Value ? Convert.ToDateTime(DataTable.Rows[0]["FechaPago"]).ToString("yyyy-MM-dd H:mm:ss") : string.Empty;
                         string PeriodicidadPago = DataTable.Rows[0]["PeriodicidadPago"] != DBNull.Value ? DataTable.Rows[0]["PeriodicidadPago"].ToString() : string.Empty;
@@ -282,7 +281,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         // This counter alone decides between updating the first document and
                         // inserting an extra one. It must advance once per table.
                         cont2++;
-                        cont1++;
                     }
                 }
             }
