@@ -95,7 +95,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 // gRecibos rows.
                 if (Nominas.Count > 0)
                 {
-                    int hijo = 0;
                     // Joins counts the payroll tables from 1. The first table updates the existing
                     // master and header rows, and every later table is inserted as its own
                     // document.
@@ -111,12 +110,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         string claveNomina = Nomina.Rows[0]["ClaveNomina"] != null && Nomina.Rows[0]["ClaveNomina"] != DBNull.Value ? Nomina.Rows[0]["ClaveNomina"].ToString() : string.Empty;
                         string tipoNomina = Nomina.Rows[0]["TipoNomina"] != null && Nomina.Rows[0]["TipoNomina"] != DBNull.Value ? Nomina.Rows[0]["TipoNomina"].ToString() : string.Empty;
 
-                        // hijo starts at 0 and advances once per payroll table, so this rewrite
-                        // runs for every table after the first. It appends hijo to the dash-free
-                        // UUID found inside claveNomina.
-                        if (hijo > 0)
+                        // For every table after the first, this rewrite appends Joins - 1 to the
+                        // dash-free UUID found inside claveNomina.
+                        if (Joins > 1)
                         {
-                            claveNomina = claveNomina.Replace(data.Tables["gMaestra"].Rows[IdMaestra - 1]["uuid"].ToString().Replace("-", ""), string.Format("{0}{1}", data.Tables["gMaestra"].Rows[IdMaestra - 1]["uuid"].ToString().Replace("-", ""), hijo.ToString()));
+                            claveNomina = claveNomina.Replace(data.Tables["gMaestra"].Rows[IdMaestra - 1]["uuid"].ToString().Replace("-", ""), string.Format("{0}{1}", data.Tables["gMaestra"].Rows[IdMaestra - 1]["uuid"].ToString().Replace("-", ""), (Joins - 1).ToString()));
                         }
 
                         // Dates are stored as text, with the hour not padded. For example, 5 March
@@ -301,7 +299,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                         // Joins advances once per payroll table, not per line. Every table after
                         // the first therefore gets the next UUID suffix.
                         Joins++;
-                        hijo++;
                     }
                 }
 
