@@ -271,9 +271,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 										{
 											foreach (XmlNode aPreNNN in ((XmlElement)aPreNN).GetElementsByTagName(prefixNS + "Retencion"))
 											{
-												if (aPreNNN.Name != prefixNS + "Retencion")
-													continue;
-
 												// Count is read before the row is added, so the
 												// stored id is Count + 1, matching the other tables.
 												int LocalIDZ1 = data.Tables["ComplementosPagosRetencion"].Rows.Count;
@@ -323,9 +320,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
 										{
 											foreach (XmlNode aPreNNN in ((XmlElement)aPreNN).GetElementsByTagName(prefixNS + "Traslado"))
 											{
-												if (aPreNNN.Name != prefixNS + "Traslado")
-													continue;
-
 												int LocalIDZ2 = data.Tables["ComplementosPagosTraslado"].Rows.Count;
 												DataRow rowsAPreZ2 = data.Tables["ComplementosPagosTraslado"].NewRow();
 												rowsAPreZ2["CVE_ENC"] = LocalIDZ2 + 1;
