@@ -229,7 +229,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                         drImp.Table.Rows.Add(drImp);
                                         if (nImp.HasChildNodes) {
                                             foreach (XmlNode nRet in ((XmlElement)nImp).GetElementsByTagName(NS + "Retencion")) {
-                                                if (nRet.Name != NS + "Retencion") { continue; }
                                                 // Here the count is taken without adding one, and
                                                 // one is added where the key is assigned. The result
                                                 // is the same 1-based key as the other tables use.
@@ -278,7 +277,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                         }
                                         if (nImp.HasChildNodes) {
                                             foreach (XmlNode nTra in ((XmlElement)nImp).GetElementsByTagName(NS + "Traslado")) {
-                                                if (nTra.Name != NS + "Traslado") { continue; }
                                                 // Same 1-based key scheme as above, with one added
                                                 // where the key is assigned.
                                                 int ClaveTra = (data.Tables["ComplementosPagosTraslado"].Rows.Count);
