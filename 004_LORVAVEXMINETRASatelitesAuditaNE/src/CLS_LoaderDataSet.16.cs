@@ -47,14 +47,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         private void CargarEstadoDeCuentaCombustible(DataSet data, string XmlContent)
         {
             XmlDocument doc = new XmlDocument();
-            try
-            {
-                doc.LoadXml(XmlContent);
-            }
-            catch (Exception ex)
-            {
-                throw;
-            }
+            doc.LoadXml(XmlContent);
 
 
             try
