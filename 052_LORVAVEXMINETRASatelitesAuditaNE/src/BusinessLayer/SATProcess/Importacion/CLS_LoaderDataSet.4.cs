@@ -580,11 +580,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         private void CargarEstadoDeCuentaCombustible(DataSet data, string XmlContent)
         {
             XmlDocument Comprobante = new XmlDocument();
-            try
-            {
-                Comprobante.LoadXml(XmlContent);
-            }
-            catch (Exception) { throw; }
+            Comprobante.LoadXml(XmlContent);
             try
             {
                 XmlNodeList nodoEstadoCuentaCombustible;
