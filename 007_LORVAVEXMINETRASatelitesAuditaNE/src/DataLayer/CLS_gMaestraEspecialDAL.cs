@@ -180,9 +180,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 if (Dset.Tables.Contains("Impuestos"))
                                     if (Dset.Tables["Impuestos"].Rows.Count > 0)
                                     {
-                                        // A new CLS_Impuestos instance is created for each
-                                        // matching Impuestos row of this payment.
-                                        CLS_Impuestos liImp = new CLS_Impuestos();
                                         List<CLS_Impuestos> liImpuestosDR = new List<CLS_Impuestos>();
                                         // Impuestos rows are matched by Pago_Id. The same lookup
                                         // for any other parent of Impuestos is not shown here.
@@ -192,7 +189,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             // that match this payment.
                                             if (item2["Pago_Id"].ToString() == item["Pago_Id"].ToString())
                                             {
-                                                liImp = new CLS_Impuestos();
+                                                // A new CLS_Impuestos instance is created for each
+                                                // matching Impuestos row of this payment.
+                                                CLS_Impuestos liImp = new CLS_Impuestos();
                                                 if (Dset.Tables["Impuestos"].Columns.Contains("TotalImpuestosRetenidos"))
                                                     liImp.TotalImpuestosRetenidos = item2["TotalImpuestosRetenidos"].ToString() == "" ? "0" : item2["TotalImpuestosRetenidos"].ToString();
                                                 if (Dset.Tables["Impuestos"].Columns.Contains("TotalImpuestosTrasladados"))
@@ -386,6 +385,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             break;
                                     }
                                 }
+                                // Emisor is assigned once its own attributes are read, so a Curp
+                                // with no address is kept. The same applies to Receptor and
+                                // Destinatario.
                                 MiComercioExterior.Emisor = MiEmisor;
                                 // Only direct children named "cce11:Domicilio" are read. This
                                 // assumes Domicilio on CLS_Emisor is already created, otherwise
@@ -429,11 +431,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     MiEmisor.Domicilio.CodigoPostal = MiAtributo.Value;
                                                     break;
                                             }
-                                            // Emisor is also assigned once its own attributes are
-                                            // read, so a Curp with no address is kept. The same
-                                            // applies to Receptor and Destinatario.
-                                            if (MiEmisor != null)
-                                                MiComercioExterior.Emisor = MiEmisor;
                                         }
                                     }
                                 }
@@ -509,8 +506,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     MiReceptor.Domicilio.CodigoPostal = MiAtributo.Value;
                                                     break;
                                             }
-                                            if (MiReceptor != null)
-                                                MiComercioExterior.Receptor = MiReceptor;
                                         }
                                     }
                                 }
@@ -575,8 +570,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     MiDestinatario.Domicilio.CodigoPostal = MiAtributo.Value;
                                                     break;
                                             }
-                                            if (MiDestinatario != null)
-                                                MiComercioExterior.Destinatario = MiDestinatario;
                                         }
                                     }
                                 }
