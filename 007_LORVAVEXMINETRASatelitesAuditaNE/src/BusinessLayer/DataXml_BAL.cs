@@ -517,8 +517,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             finally
             {
-                // This clears and disposes the caller's Impuesto table. Later rows then see zero
-                // rows and skip the tax lookup.
+                // This clears and disposes the Impuesto table it is given: GetData passes a copy
+                // for each full batch, and the caller's own table only for the last rows.
                 ClearData(Impuesto);
                 ClearData(Temp);
             }
