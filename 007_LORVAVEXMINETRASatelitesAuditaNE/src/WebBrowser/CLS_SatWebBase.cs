@@ -288,8 +288,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
 
 
 
-                // Blocks the thread for 5 seconds and then pumps messages once so that the
-                // submitted page can start loading.
+                // The submitted page has already been waited for above; this still blocks the
+                // thread for a fixed 5 seconds and then pumps messages once.
                 System.Threading.Thread.Sleep(5000);
                 Application.DoEvents();
 
