@@ -143,9 +143,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 DT.Columns.Remove("No");
                 BulkIns(nameTable, DT);
                 InsertNewMetadatos(nameTable, StartDate, EndDate);
-                // Runs only when the merge call returns normally. If anything before it throws,
-                // the staging table is left in place; CreateDataTableTemp's IF NOT EXISTS means
-                // the next run reuses it.
+                // Runs only when the merge call returns normally; a failed merge has already
+                // dropped the staging table inside its SQL. If anything before the merge throws,
+                // the table is left in place; CreateDataTableTemp's IF NOT EXISTS means the next
+                // run reuses it.
                 DropTableTemp(nameTable);
 
             }
