@@ -191,19 +191,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     }
                 }
                 connection.Close();
-                if (connection != null)
-                {
-                    connection.Dispose();
-                }
                 return data;
             }
             catch (Exception ex)
+            {
+                throw new Exception("ImportMetadata: " + ex.Message);
+            }
+            finally
             {
                 if (connection != null)
                 {
                     connection.Dispose();
                 }
-                throw new Exception("ImportMetadata: " + ex.Message);
             }
 
         }
