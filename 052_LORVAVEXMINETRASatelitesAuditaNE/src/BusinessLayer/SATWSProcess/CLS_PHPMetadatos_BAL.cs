@@ -234,7 +234,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 }
                 //Cerrar conexiones;
                 cnection.Close();
-                if (cnection != null) cnection.Dispose();
                 return data;
             }
             catch (Exception ex)
