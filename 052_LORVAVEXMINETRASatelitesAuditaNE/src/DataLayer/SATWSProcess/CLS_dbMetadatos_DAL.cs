@@ -142,16 +142,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             try
             {
                 string TableNameTemp = "dbMetadatosTemp";
-                //CREATE THE TEMP TABLE
-                CreateDataTableTemp(TableNameTemp);
                 //FILTER THE DATATABLE BY RANGE DATE
                 DataRow[] Rows = tablaTemporal.Select("FechaEmision  >= #" + StartDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + EndDate.ToString("MM/dd/yyyy 23:59:59") + "#");
-                // CopyToDataTable throws on no rows, so an empty range drops the staging table and ends.
+                // CopyToDataTable throws on no rows, so an empty range ends before the staging table is created.
                 if (Rows.Length == 0)
                 {
-                    DropTableTemp(TableNameTemp);
                     return;
                 }
+                //CREATE THE TEMP TABLE
+                CreateDataTableTemp(TableNameTemp);
                 DataTable dt = Rows.CopyToDataTable();
                 // The source table has a "No" column; it is removed before the copy and only the
                 // mapped columns are sent.
