@@ -486,11 +486,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                 break;
                                         }
 
-                                        if (Emisor != null)
-                                        {
-                                            Comercio.Emisor = Emisor;
-                                        }
-
                                     }
                                 }
                             }
@@ -569,11 +564,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                 Receptor.Domicilio.CodigoPostal = ReceptorD.Value;
                                                 break;
                                         }
-
-                                        if (Receptor != null)
-                                        {
-                                            Comercio.Receptor = Receptor;
-                                        }
                                     }
                                 }
                             }
@@ -640,11 +630,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             case "codigopostal":
                                                 Destinatario.Domicilio.CodigoPostal = DestinatarioD.Value;
                                                 break;
-                                        }
-
-                                        if (Destinatario != null)
-                                        {
-                                            Comercio.Destinatario = Destinatario;
                                         }
                                     }
                                 }
