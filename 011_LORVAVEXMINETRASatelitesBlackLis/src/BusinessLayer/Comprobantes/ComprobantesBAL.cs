@@ -693,10 +693,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                         }
                         string SelloSAT = this.GetSelloSAT(_id, Module);
 
-                        if (_comprobante != null)
-                        {
-                            cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
-                        }
+                        cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
 
                         string nameFile = string.Format("{0}_{1}.pdf", _comprobante.RFC, _comprobante.UUID);
                         string PDF_SavePath = Path.Combine(savePath, nameFile);
