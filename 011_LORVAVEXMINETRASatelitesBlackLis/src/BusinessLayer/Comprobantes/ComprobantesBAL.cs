@@ -657,7 +657,6 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
             {
                 if (TempGridCheckMark.SelectedCount > 0)
                 {
-                    ReportDocument cryRptDoc = new ReportDocument();
                     page = 0;
                     pageSize = TempGridCheckMark.SelectedCount;
 
