@@ -967,16 +967,12 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                 bool allSuccess = true;
                 for (int i = 0; i < Ids.Length; i++)
                 {
-                    bool success = true;
                     int ID = Convert.ToInt32(Ids[i]);
                     SplashScreenManager.Default.SetWaitFormCaption("Procesando_LN");
                     SplashScreenManager.Default.SetWaitFormDescription(string.Format("Registro{0}de{1}_LN", i, Ids.Length));
 
-                    this.DownloadXML(ID, Module, savePath, ref success);
-                    if (!success)
-                    {
-                        allSuccess = false;
-                    }
+                    // DownloadXML only ever sets the flag to false, so one failure keeps it false.
+                    this.DownloadXML(ID, Module, savePath, ref allSuccess);
                 }
 
                 if (SplashScreenManager.Default.IsSplashFormVisible)
