@@ -163,9 +163,11 @@ public class CsvDownloadForm : eBookGeneralRibbonForm
 
             try
             {
-                WebClient VWebClient = new WebClient();
-                // DownloadFile blocks this worker thread and overwrites a file with the same name.
-                VWebClient.DownloadFile(new Uri(VAddress ?? string.Empty), VFilePath ?? string.Empty);
+                using (WebClient VWebClient = new WebClient())
+                {
+                    // DownloadFile blocks this worker thread and overwrites a file with the same name.
+                    VWebClient.DownloadFile(new Uri(VAddress ?? string.Empty), VFilePath ?? string.Empty);
+                }
             }
             catch (Exception ErVException)
             {
