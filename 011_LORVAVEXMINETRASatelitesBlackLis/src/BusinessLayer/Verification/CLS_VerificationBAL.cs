@@ -956,16 +956,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
                     // Acuse, and both folders are created here when missing.
                     try
                     {
-						if (!Directory.Exists(ReportPath))
-                        {
-							Directory.CreateDirectory(ReportPath);
-						}
-						
-						if (Directory.Exists(ReportPath))
-                        {
-                            Directory.CreateDirectory(ReportPath + @"\" + Acuse);
-                            AcuseRegistro.WriteXml(ReportPath + @"\" + Acuse + @"\_diskColumn.xml");
-                        }
+                        Directory.CreateDirectory(ReportPath + @"\" + Acuse);
+                        AcuseRegistro.WriteXml(ReportPath + @"\" + Acuse + @"\_diskColumn.xml");
                     }
                     catch (System.Exception)
                     {
