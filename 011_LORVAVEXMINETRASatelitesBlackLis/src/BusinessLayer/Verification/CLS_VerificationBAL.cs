@@ -388,10 +388,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 							objAuth.Password = PassConsultasTerceros;
 							var BkCLS_DownloadDAL = new CLS_DownloadDAL();
 							// isFinished stays true until a call succeeds, and the loop runs while
-							// it is true. Each failure costs one of five attempts and a 5-second
-							// pause, so a service that always fails adds about 25 seconds of
-							// waiting. After the fifth failure the last error is rethrown, and the
-							// run goes through the catch at the end of the method.
+							// it is true. Each failure costs one of five attempts, and each of the
+							// first four a 5-second pause, so a service that always fails adds
+							// about 20 seconds of waiting. The fifth failure is rethrown at once,
+							// and the run goes through the catch at the end of the method.
 							var isFinished = true;
 							var maximumAttempts = 5;
 							// The table name becomes the element name in the XML sent to the
@@ -416,8 +416,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 								catch (Exception)
 								{
 									--maximumAttempts;
-									Thread.Sleep(5000);
 									if (maximumAttempts == 0) throw;
+									Thread.Sleep(5000);
 								}
 							}
 
@@ -577,8 +577,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						catch (Exception)
 						{
 							--maximumAttempts;
-							Thread.Sleep(5000);
 							if (maximumAttempts == 0) throw;
+							Thread.Sleep(5000);
 						}
 					}
 
@@ -729,8 +729,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 								catch (Exception)
 								{
 									--maximumAttempts;
-									Thread.Sleep(5000);
 									if (maximumAttempts == 0) throw;
+									Thread.Sleep(5000);
 								}
 							}
 		
@@ -871,8 +871,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Verificati
 						catch (Exception)
 						{
 							--maximumAttempts;
-							Thread.Sleep(5000);
 							if (maximumAttempts == 0) throw;
+							Thread.Sleep(5000);
 						}
 						
 					}
