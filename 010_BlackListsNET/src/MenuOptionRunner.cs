@@ -445,8 +445,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             // The id must be numeric, or Convert.ToInt32 throws.
             CLS_ResultInfo cLS_ResultInfo2 = cOMPROBANTESBAL.GetResult(Convert.ToInt32(lTI), oInvoicesModule);
             lItem.SetResultInfo(cLS_ResultInfo2);
-            lItem.ShowDialog();
-            lItem.Dispose();
+            this.ExecuteForm(lItem);
             return;
         }
         System.Windows.Forms.MessageBox.Show("No es posible visualizar más de un registro a la vez", "PDF", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
