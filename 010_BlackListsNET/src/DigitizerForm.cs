@@ -163,17 +163,13 @@ public sealed class DigitizerForm : eBookGeneralRibbonForm
     private void openBarButtonItem_ItemClick(object sender, ItemClickEventArgs e) {
         try {
             Cursor = Cursors.WaitCursor;
-            if (rowSelector != null) {
-                if (rowSelector.SelectedCount == 0) {
-                    MessageBox.Show(LocalizedText.a(966359901), LocalizedText.a(966359813));
-                }
-            }
-            // Opening needs exactly one checked row.
-            if (rowSelector != null && rowSelector.SelectedCount == 1) {
-                // The row must be a DataRowView. Its ID column is read as text and parsed, so an
-                // empty or non-numeric value throws.
+            if (rowSelector != null && rowSelector.SelectedCount == 0) {
+                MessageBox.Show(LocalizedText.a(966359901), LocalizedText.a(966359813));
+            } else if (rowSelector != null && rowSelector.SelectedCount == 1) {
+                // Opening needs exactly one checked row. The row must be a DataRowView. Its ID
+                // column is read as text and parsed, so an empty or non-numeric value throws.
                 new Funciones().OpenDocumentFile(Convert.ToInt32((rowSelector.GetSelectedRow(0) as DataRowView)[LocalizedText.a(966359764)].ToString()));
-            } else if (rowSelector == null || rowSelector.SelectedCount != 0) {
+            } else {
                 MessageBox.Show(LocalizedText.a(966359718), LocalizedText.a(966359813));
             }
         }
