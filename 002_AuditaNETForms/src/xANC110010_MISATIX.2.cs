@@ -341,6 +341,7 @@ namespace AuditaNET.Forms
                     TempGridCheckMarkSelection.ClearSelection();
 
                     List<CLS_gMaestraInfo> list = new List<CLS_gMaestraInfo>();
+                    TrabajadoresZalbenobarButtonItem.Enabled = false;
 
                     foreach (int Agrupacion in ctrL_GeneralAgrupacion1.AgrupacionIdList)
                     {
@@ -350,15 +351,11 @@ namespace AuditaNET.Forms
                         {
                             foreach (var gMaestra in maestrasXAgrupacion)
                             {
-                                // The first row resets the button's state, and any qualifying
-                                // row after that enables it.
+                                // The button is enabled when any row is an "egreso" payroll
+                                // receipt.
                                 if (gMaestra.Origen.Trim() == "Recibos de Nómina" && string.Equals(gMaestra.TipoComprobante, "egreso"))
                                 {
                                     TrabajadoresZalbenobarButtonItem.Enabled = true;
-                                }
-                                else if (list.Count == 0)
-                                {
-                                    TrabajadoresZalbenobarButtonItem.Enabled = false;
                                 }
 
                                 // Amounts are converted in place on the shared objects, and
