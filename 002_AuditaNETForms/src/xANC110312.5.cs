@@ -116,15 +116,12 @@ namespace AuditaNET.Forms
                                     else { Ids = string.Format("{0},{1}", Ids, Maestra.ID); }
                                     if (string.Equals(Maestra.Origen.Trim(), "Recibos de Nómina".Trim())) { IdsRecibos = string.IsNullOrEmpty(IdsRecibos) ? Maestra.ID.ToString() : string.Format("{0},{1}", IdsRecibos, Maestra.ID); }
                                     else { IdsComprobantes = string.IsNullOrEmpty(IdsComprobantes) ? Maestra.ID.ToString() : string.Format("{0},{1}", IdsComprobantes, Maestra.ID); }
-                                    if (Comprobante != null)
-                                    {
-                                        // The QR code must be stored before the report runs,
-                                        // because the report reads it; it is removed again after
-                                        // printing.
-                                        QRCodeBAL.BuildAndInsertQRCode(BookId, Maestra.ID, Maestra.Total, Maestra.TipoDeCambio, Maestra.VersionCFDI, Comprobante.SelloCFD, Maestra.RFCEmisor, Maestra.RFCReceptor, Maestra.uuid, 2);
-                                    }
+                                    // The QR code must be stored before the report runs,
+                                    // because the report reads it; it is removed again after
+                                    // printing.
+                                    QRCodeBAL.BuildAndInsertQRCode(BookId, Maestra.ID, Maestra.Total, Maestra.TipoDeCambio, Maestra.VersionCFDI, Comprobante.SelloCFD, Maestra.RFCEmisor, Maestra.RFCReceptor, Maestra.uuid, 2);
                                 }
-                                else if (Comprobante == null || String.IsNullOrEmpty(Comprobante.SelloCFD))
+                                else
                                 {
                                     ErroresPDF++;
                                 }
