@@ -1090,7 +1090,8 @@ namespace AuditaNET.Forms.Dalnolio
             }
 
             // The file is opened only if it exists. Otherwise the export is reported as not saved.
-            if (File.Exists(FileName))
+            bool Saved = File.Exists(FileName);
+            if (Saved)
             {
                 try
                 {
@@ -1108,7 +1109,7 @@ namespace AuditaNET.Forms.Dalnolio
             // FINISHED restores bEnableEvents and the cursor before the closing message, which is
             // shown only when the file was saved.
             CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
-            if (File.Exists(FileName))
+            if (Saved)
                 MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
         }
     }
