@@ -169,9 +169,9 @@ namespace AuditaNET.Forms.Talvatec
                                     auxDt = new DataTable();
                                     auxDt = dtRecibosNomina.Clone();
                                     contador = 0;
-                                    // parte and contador are declared outside the day loop and
-                                    // never reset per day, so part numbers keep climbing across
-                                    // days.
+                                    // parte is declared outside the day loop and never reset
+                                    // per day, so part numbers keep climbing across days;
+                                    // contador is back at zero after each day's last sheet.
                                     parte++;
                                     contadorHojas++;
                                 }
