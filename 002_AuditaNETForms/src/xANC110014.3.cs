@@ -247,12 +247,6 @@ namespace AuditaNET.Forms
                                         l_objReportDocument.ExportOptions.DestinationOptions = l_objDiskDestinationOptions;
                                         l_objReportDocument.Export();
                                         l_objDiskDestinationOptions = null;
-                                        // The report document is closed and disposed on every
-                                        // successful export, releasing it before the next invoice
-                                        // loads.
-                                        l_objReportDocument.Close();
-                                        l_objReportDocument.Dispose();
-                                        l_objReportDocument = null;
 
                                         //Guarda en bitacora
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.Origen, "");
@@ -260,6 +254,12 @@ namespace AuditaNET.Forms
                                     catch (Exception ex)
                                     {
                                         errorMessage = string.Format("La factura con UUID [{0}] no pudo exportarse.\n {1}", gMaestraInfo.uuid, ex.Message);
+                                    }
+                                    finally
+                                    {
+                                        // The report document is closed and disposed after every
+                                        // export, failed or not, releasing it before the next
+                                        // invoice loads.
                                         if (l_objReportDocument != null)
                                         {
                                             l_objReportDocument.Close();
