@@ -265,7 +265,6 @@ namespace AuditaNET.Forms
             bEnableEvents = true;
             string mes = MonthComboBoxEdit.SelectedItem.ToString();
             int Año = Convert.ToInt32(AnioSpinEdit.EditValue);
-            OrigenlabelControl.Text = string.Empty;
             xANC110013_Load(this, new EventArgs());
             AnioSpinEdit.EditValue = Año;
             MonthComboBoxEdit.SelectedItem = mes;
@@ -317,13 +316,14 @@ namespace AuditaNET.Forms
 
         #region PERMISSIONS
         /// <summary>
-        /// Appends to the existing label text rather than replacing it, so calling this again
-        /// without clearing the label would duplicate entries.
+        /// The label text is cleared first and then appended to, so calling this again through a
+        /// reload does not duplicate entries.
         /// </summary>
         private void LoadUserPermissions()
         {
             try
             {
+                OrigenlabelControl.Text = string.Empty;
                 LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL permissionBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL();
                 if (CurrentSatellite == SatelliteType.AuditaNET)
                 {
