@@ -757,7 +757,6 @@ namespace AuditaNET.Forms
                         CLS_IoXML_BAL ioBAL = new CLS_IoXML_BAL();
                         CLS_gMaestraSAT_BAL gmaestraBAL = new CLS_gMaestraSAT_BAL();
                         CLS_gComproanteSAT_BAL gcomprobanteBAL = new CLS_gComproanteSAT_BAL();
-                        int idGMaestra = 0;
                         ClientsDataset = new CLS_BookDataset("eClient", "1 > 2", null, gmaestraBAL.ConnectionString);
                         SuppliersDataset = new CLS_BookDataset("eSupplier", "1 > 2", null, gmaestraBAL.ConnectionString);
                         TrabajadorDataset = new CLS_BookDataset("eTrabajador", "1 > 2", null, gmaestraBAL.ConnectionString);
