@@ -1254,7 +1254,7 @@ namespace AuditaNET.Forms
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(fileNameWithPath, FileInfo.FileData);
 
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", gMaestraInfo.Serie + gMaestraInfo.Folio + ".PDF", "", 0, "Descarga OK", gMaestraInfo.Origen, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", gMaestraInfo.Serie + gMaestraInfo.Folio + ".pdf", "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                     }
                                 }
                                 else
