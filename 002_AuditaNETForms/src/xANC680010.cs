@@ -446,7 +446,7 @@ namespace AuditaNET.Forms
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(Archivo, FileAttachInfo.FileData);
 
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Descarga OK", gMaestraInfo.Origen, "");
                                     }
                                 }
                                 else
