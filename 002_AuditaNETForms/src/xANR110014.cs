@@ -1171,7 +1171,7 @@ namespace AuditaNET.Forms
                                     {
                                         LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(reportDestination, fileAttach.FileData);
 
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.xml", gMaestra.Serie, gMaestra.Folio), "", 0, "Descarga OK", gMaestra.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", String.Format("{0}{1}.pdf", gMaestra.Serie, gMaestra.Folio), "", 0, "Descarga OK", gMaestra.Origen, "");
                                     }
                                 }
                                 else
