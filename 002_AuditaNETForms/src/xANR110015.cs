@@ -401,7 +401,7 @@ namespace AuditaNET.Forms
                             {
                                 CLS_FileAccess.WriteFile(myFilePath, fileAttach.FileData);
                                 XMLFilePath = myFilePath;
-                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", myItem.Serie, myItem.Folio), "", 0, "Descarga OK", myItem.TipoComprobante, "");
+                                CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", myItem.Serie, myItem.Folio), "", 0, "Descarga OK", myItem.Origen, "");
                             }
                         }
                         else
@@ -1043,7 +1043,7 @@ namespace AuditaNET.Forms
                                     if (fileAttach != null && fileAttach.Id > 0)
                                     {
                                         CLS_FileAccess.WriteFile(XMLFilePath, fileAttach.FileData);
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", myItem.Serie, myItem.Folio), "", 0, "Descarga OK", myItem.TipoComprobante, "");
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.pdf", myItem.Serie, myItem.Folio), "", 0, "Descarga OK", myItem.Origen, "");
                                     }
                                 }
                                 else
