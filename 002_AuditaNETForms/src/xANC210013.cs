@@ -956,6 +956,11 @@ namespace AuditaNET.Forms
 
                             resultados.Rows.Clear();
                             SATBrowser.Navigate(SATBrowser.Url);
+                            if (NoDescargados == null)
+                            {
+                                NoDescargados = new List<DateTime>();
+                            }
+                            NoDescargados.Add(initialDate);
                             return resultados;
                         }
                     }
