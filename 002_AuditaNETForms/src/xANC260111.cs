@@ -255,7 +255,6 @@ namespace AuditaNET.Forms
             string PathReciboNomina = Path.Combine(localStartupPath, "Recibo11.xml");
             string pathFacturaIngreso11 = Path.Combine(localStartupPath, "Factura11.xml");
             string pathReciboIngreso33 = Path.Combine(localStartupPath, "Recibo11.xml");
-            string pathFacturaIngreso33 = Path.Combine(localStartupPath, "Factura11.xml");
             XmlDocument xmlDoc = new XmlDocument();
 
             // The payroll branch writes and restores "Recibo1.xml" from the Recibo resource
