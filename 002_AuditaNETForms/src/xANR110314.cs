@@ -813,12 +813,16 @@ namespace AuditaNET.Forms
                         //Imprimimos el documento en cuestión
                         CLS_Report Report = new CLS_Report();
                         Report.connectionString = CONFIG.SystemConnectionString;
-                        Report.PerformReport(ReportInfo.Id, Criteria, 0);                        
-                        
-
-                        for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
+                        try
                         {
-                            qrBAL.DeleteQRCode(99, Convert.ToInt32(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i))["IdgMaestra"]));
+                            Report.PerformReport(ReportInfo.Id, Criteria, 0);
+                        }
+                        finally
+                        {
+                            for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
+                            {
+                                qrBAL.DeleteQRCode(99, Convert.ToInt32(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i))["IdgMaestra"]));
+                            }
                         }
                     }
 
