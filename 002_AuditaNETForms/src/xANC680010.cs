@@ -347,8 +347,14 @@ namespace AuditaNET.Forms
                                 }
                             }
                             FilterNames.Add(gMaestraIds);
-                            new CLS_Report().PerformReport(reportInfo.Id, FilterNames, 0);
-                            qrCodeBal.DeleteQRCode(CurrentSettings.BookId, gMaestraIds);
+                            try
+                            {
+                                new CLS_Report().PerformReport(reportInfo.Id, FilterNames, 0);
+                            }
+                            finally
+                            {
+                                qrCodeBal.DeleteQRCode(CurrentSettings.BookId, gMaestraIds);
+                            }
                         }
                     }
                 }
