@@ -722,9 +722,14 @@ namespace AuditaNET.Forms
 
                         var report = new LORVAVEX.MINETRA.WinForms.eBOOK.CLS_Report();
                         report.connectionString = CONFIG.SystemConnectionString;
-                        report.PerformReport(reportEntity.Id, parameters, 0);
-
-                        _qRCodeBAL.DeleteQRCode(99, gMaestra.ID);
+                        try
+                        {
+                            report.PerformReport(reportEntity.Id, parameters, 0);
+                        }
+                        finally
+                        {
+                            _qRCodeBAL.DeleteQRCode(99, gMaestra.ID);
+                        }
                     }
                 }
                 catch (Exception ex)
