@@ -728,9 +728,14 @@ namespace AuditaNET.Forms
 
                         var rep = new CLS_Report();
                         
-                        rep.PerformReport(rptItem.Id, arrayIdgMaestra,0);
-
-                        QRCodeBal.DeleteQRCode(99, myItem.ID);
+                        try
+                        {
+                            rep.PerformReport(rptItem.Id, arrayIdgMaestra,0);
+                        }
+                        finally
+                        {
+                            QRCodeBal.DeleteQRCode(99, myItem.ID);
+                        }
                     }
 
                 }
