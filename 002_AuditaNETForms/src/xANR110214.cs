@@ -881,11 +881,16 @@ namespace AuditaNET.Forms
 
                         CLS_Report standarReport = new CLS_Report();
                         standarReport.connectionString = CONFIG.SystemConnectionString;
-                        standarReport.PerformReport(_ReportInfo.Id, arrayList, 0);
-
-                        // The delete comes after PerformReport, so the report can read the QR
-                        // record while it runs.
-                        _QRCodeBAL.DeleteQRCode(99, _gMaestraInfo.ID);
+                        try
+                        {
+                            standarReport.PerformReport(_ReportInfo.Id, arrayList, 0);
+                        }
+                        finally
+                        {
+                            // The delete comes after PerformReport, so the report can read the QR
+                            // record while it runs.
+                            _QRCodeBAL.DeleteQRCode(99, _gMaestraInfo.ID);
+                        }
                     }
                 }
                 catch (System.Exception exc)
