@@ -317,13 +317,13 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     strRazonFacturas = string.Empty;
                 }
 
-                strCodigoEstatus = strCodigoEstatus.Substring(0, strCodigoEstatus.Length - 1);
-                sParamEstatus = sParamEstatus.Substring(0, sParamEstatus.Length - 1);
-                strRFC69 = strRFC69.Substring(0, strRFC69.Length - 1);
-                strDOFHREF = strDOFHREF.Substring(0, strDOFHREF.Length - 1);
-                sParam = sParam.Substring(0, sParam.Length - 1);
-                sParamEstatusDefinitivo = sParamEstatusDefinitivo.Substring(0, sParamEstatusDefinitivo.Length - 1);
-                sRFCs = sRFCs.Substring(0, sRFCs.Length - 1);
+                strCodigoEstatus = TrimLast(strCodigoEstatus);
+                sParamEstatus = TrimLast(sParamEstatus);
+                strRFC69 = TrimLast(strRFC69);
+                strDOFHREF = TrimLast(strDOFHREF);
+                sParam = TrimLast(sParam);
+                sParamEstatusDefinitivo = TrimLast(sParamEstatusDefinitivo);
+                sRFCs = TrimLast(sRFCs);
                 sRFCs = sRFCs.Replace(",", " OR ");
 
                 StringBuilder sql = new StringBuilder(@"CREATE PROCEDURE #ESQUEMALIBRO.RFCArticulo69B");
@@ -385,12 +385,12 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 sql.AppendLine(@"END");
                 sql.AppendLine();
                 sql.AppendLine(@" /*Estatus*/");
-                sql.AppendLine(@" SET @QueryString = N'UPDATE TMPArticulo69BDOFIndicadoresRFC SET " + strCodigoEstatus + "' or ");
-                sql.AppendLine(@" SET @HREF = N'" + strCodigoEstatus + "' or ");
-                sql.AppendLine(@" EXECUTE (@QueryString);");
-                sql.AppendLine(@" SET @FechaDOF = N'UPDATE TMP SET " + strRFC69 + "' or ");
+                sql.AppendLine(@" SET @QueryString = N'UPDATE TMPArticulo69BDOFIndicadoresRFC SET " + EscapeSql(strCodigoEstatus) + "';");
+                sql.AppendLine(@" SET @HREF = N'" + EscapeSql(strCodigoEstatus) + "';");
                 sql.AppendLine(@" SET @QueryString = @QueryString + N' WHERE Usuario = ''' + @Usuario + N''';';");
-                sql.AppendLine(@" SET @NombreRFCs = N'" + sParamEstatusDefinitivo + "' or ");
+                sql.AppendLine(@" SET @FechaDOF = N'UPDATE TMP SET " + EscapeSql(strRFC69) + "';");
+                sql.AppendLine(@" EXECUTE (@QueryString);");
+                sql.AppendLine(@" SET @NombreRFCs = N'" + EscapeSql(sParamEstatusDefinitivo) + "';");
                 sql.AppendLine();
                 sql.AppendLine(@" /*HREF*/");
                 sql.AppendLine(@" SET @QueryString = N'UPDATE TMP SET [RFCsPresuntos_Link] = ' + @HREF");
@@ -407,7 +407,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 sql.AppendLine(@" SET @CodRFC69B = 12;");
                 sql.AppendLine();
                 sql.AppendLine(@" /*DOF*/");
-                sql.AppendLine(@" SET @HREF = N'" + strDOFHREF);
+                sql.AppendLine(@" SET @HREF = N'" + EscapeSql(strDOFHREF));
                 sql.AppendLine(@" ';");
                 sql.AppendLine(@" SET @FechaDOF = ISNULL(@FechaDOF, CONVERT(nvarchar(30), GETDATE(), 112));");
                 sql.AppendLine();
@@ -445,7 +445,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 sql.AppendLine(@" DECLARE @Tipos nvarchar(Max);");
                 sql.AppendLine();
                 sql.AppendLine(@" /*Columnas*/");
-                sql.AppendLine(@" SET @Columnas = N'" + sParam.Replace("@", string.Empty) + "' or ");
+                sql.AppendLine(@" SET @Columnas = N'" + sParam.Replace("@", string.Empty) + "';");
                 sql.AppendLine(@" SET @Tipos = N'" + sParam.Replace("@", "@p").Replace(",", " nvarchar(Max), ").Replace(";", " nvarchar(Max), "));
                 sql.AppendLine(@" nvarchar(Max)';");
                 sql.AppendLine(@" SET @parameterDefinition = @Tipos;");
@@ -615,7 +615,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     sText.AppendLine(@"/*Totales*/");
                     sText.AppendLine();
                     sText.AppendLine(@"SELECT COUNT(*) FROM #RFCsLista; -- " + _EsquemaLibro);
-                    sText.AppendLine(@"SET @Registros = @@ROWCOUNT;");
+                    sText.AppendLine(@"SET @Registros = (SELECT COUNT(*) FROM #RFCsLista);");
                     sText.AppendLine(@"/*Sin registros*/");
                     sText.AppendLine(@"IF @Registros = 0");
                     sText.AppendLine(@"PRINT '';");
@@ -625,7 +625,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     sText.AppendLine(@"FROM RFCArticulo69BLN LN INNER JOIN #RFCsLista LST ON LST.RFC = LN.RFC;");
                     sText.AppendLine();
                     sText.AppendLine(@"SELECT idtmp, RFC, RazonSocial, Origen FROM #RFCsLista ORDER BY RazonSocial;");
-                    sText.AppendLine(@" PRINT 'Sin registros';");
+                    sText.AppendLine(@"IF @Registros = 0 PRINT 'Sin registros';");
                     sText.AppendLine(@"DROP TABLE #RFCsLista;");
                     sText.AppendLine();
                     sText.AppendLine(@" IF OBJECT_ID(N'tempdb..#TempParametros') IS NOT NULL");
@@ -1017,7 +1017,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 sText.AppendLine(@"IF @Detalles = 1");
                 sText.AppendLine(@"BEGIN -- Detalle");
                 sText.AppendLine(@" SET @Registros = @@ROWCOUNT;");
-                sText.AppendLine(@" SELECT TMP.idtmp Codigo, @Modulo Modulo, TMP.RFC RFCOriginal, TMP.RazonSocial RazonSocialRelacionada,");
+                sText.AppendLine(@" SELECT TMP.idtmp Codigo, @Modulo Modulo, TMP.RFC RFCOriginal, TMP.RazonSocial RazonSocialRelacionada, TMP.Direccion Direccion,");
                 sText.AppendLine(@"  0 Pagos_DirecPPD, 0 Pagado_DirecPPD, 0 SinPago_DirecPPD, 0 Facturas_DirecPPD, 0 Total_DirecPPD,");
                 sText.AppendLine(@"  0 Pagos_DirecPUE, 0 Pagado_DirecPUE, 0 SinPago_DirecPUE, 0 Facturas_DirecPUE, 0 Total_DirecPUE");
                 sText.AppendLine(@" INTO #Concentrado");
@@ -1026,6 +1026,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 sText.AppendLine(@" EXECUTE(@QueryString);");
                 sText.AppendLine(@"END");
                 sText.AppendLine();
+                sText.AppendLine(@"IF OBJECT_ID(N'tempdb..#Concentrado') IS NOT NULL");
                 sText.AppendLine(@"UPDATE CON SET CON.Direccion = TMP.Direccion FROM #Concentrado CON INNER JOIN " + this._HeaderName + @" TMP ON TMP.idtmp = CON.Codigo");
                 sText.AppendLine(@"WHERE TMP.empresa = @Division;");
                 sText.AppendLine();
@@ -1082,13 +1083,13 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 sText.AppendLine(@" WHERE Total >= @TotalFacturas");
                 sText.AppendLine(@" GROUP BY Modulo");
                 sText.AppendLine(@" ORDER BY Modulo;");
-                sText.AppendLine(@"IF OBJECT_ID(N'tempdb..#Resultado') IS NOT NULL");
                 sText.AppendLine(@"SET @Meses = DATEDIFF(MONTH, @FechaInicial, @FechaFinal);");
+                sText.AppendLine(@"IF OBJECT_ID(N'tempdb..#Resultado') IS NOT NULL");
                 sText.AppendLine(@" DROP TABLE #Resultado;");
                 sText.AppendLine();
                 sText.AppendLine(@"SET @Pagos = (SELECT COUNT(*) FROM #Concentrado);");
-                sText.AppendLine(@"IF OBJECT_ID(N'tempdb..#Resultado') IS NOT NULL");
                 sText.AppendLine(@"SET @Total = (SELECT SUM(Total_DirecPPD + Total_DirecPUE) FROM #Concentrado);");
+                sText.AppendLine(@"IF OBJECT_ID(N'tempdb..#Resultado') IS NOT NULL");
                 sText.AppendLine(@" DROP TABLE #Resultado;");
                 sText.AppendLine(@"IF OBJECT_ID(N'tempdb..#Totales') IS NOT NULL");
                 sText.AppendLine(@"WHERE ISNULL(TMP.Incluir, '') = 'S'");
@@ -1226,6 +1227,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
         private static string QuoteIdentifier(string value)
         {
             return "[" + (value ?? string.Empty).Replace("]", "]]") + "]";
+        }
+
+        /// <summary>
+        /// Removes the last character of a value when it is not empty.
+        /// </summary>
+        private static string TrimLast(string value)
+        {
+            return value.Length > 0 ? value.Substring(0, value.Length - 1) : value;
         }
         #endregion
     }
