@@ -117,9 +117,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     // null login is written as an empty user.
                     string UsuarioSeguro = (GLOBAL.gUsuario.Login ?? string.Empty).Replace("'", "''");
                     // The table name is placed in the text as GetHeaderTableName returns it.
-                    // Convert.ToInt32 turns a null scalar into 0, so the result is the first
-                    // column of any result set, or 0 when the statement returns none.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET ESISTEXT = {1}, ESISUSRID = '{2}' WHEre ESISIDLN IN ({3});", Tabla, EstatusSeguro, UsuarioSeguro, ListaSegura), ConnectionString));
+                    // The result is the number of rows the UPDATE changed.
+                    return SqlHelper.ExecuteNonQuery(string.Format("UPDATE {0} SET ESISTEXT = {1}, ESISUSRID = '{2}' WHEre ESISIDLN IN ({3});", Tabla, EstatusSeguro, UsuarioSeguro, ListaSegura), ConnectionString);
                 }
                 else
                     return -1;
@@ -249,7 +248,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     // columns start at -1, and DIVIORG is the int 2 on every row. The flags map to
                     // sources as ANY_A69 suppliers, ANY_70 customers, ANY_71 goods entries,
                     // ANY_1305 goods exits, ANY_205 credit notes and ANY_206 electronic invoices.
-                    queryA69.AppendLine("     IND.ESISIDLN,IND.ESISRFC,IND.ESISNOM,IND.ESISURL,CONVERT(CHAR(1), '') ANY_A69,CONVERT(CHAR(1), '') ANY_70,CONVERT(CHAR(1), '') ANY_71,  ");
+                    queryA69.AppendLine("     IND.ESISIDLN,IND.ESISRFC,IND.ESISNOM,IND.ESISURL,IND.ESISISDELETE,CONVERT(CHAR(1), '') ANY_A69,CONVERT(CHAR(1), '') ANY_70,CONVERT(CHAR(1), '') ANY_71,  ");
                     queryA69.AppendLine("     CONVERT(CHAR(1), '') ANY_1305,CONVERT(CHAR(1), '') ANY_205,CONVERT(CHAR(1), '') ANY_206,CONVERT(int, 0) ENTRADAS, CONVERT(int, 0) SALIDAS,  ");
                     queryA69.AppendLine("     CONVERT(int, 0) NOTASCREDI,CONVERT(int, 0) CFDI,CONVERT(int, 0) ADMIN,CONVERT(int, 0) ADMINXML,CONVERT(int, -1) ADMINXML_CK,CONVERT(int, -1) BANDERA,  ");
                     queryA69.AppendLine("     CONVERT(int, -1) FACTXML,CONVERT(VARCHAR(5),'')SUCURSALES,CONVERT(VARCHAR(5),'')SUCURSALESXML,CONVERT(int,0) TCLIENTPROV, 2 DIVIORG  ");
@@ -366,7 +365,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     queryA69.AppendLine("	DROP TABLE ##RFCArticulo69_Local ");
                     queryA69.AppendLine("");
                     queryA69.AppendLine("SELECT ");
-                    queryA69.AppendLine("     IND.ESISIDLN,IND.ESISRFC,IND.ESISNOM,IND.ESISURL,CONVERT(CHAR(1), '') ANY_A69,CONVERT(CHAR(1), '') ANY_70,CONVERT(CHAR(1), '') ANY_71,  ");
+                    queryA69.AppendLine("     IND.ESISIDLN,IND.ESISRFC,IND.ESISNOM,IND.ESISURL,IND.ESISISDELETE,CONVERT(CHAR(1), '') ANY_A69,CONVERT(CHAR(1), '') ANY_70,CONVERT(CHAR(1), '') ANY_71,  ");
                     queryA69.AppendLine("     CONVERT(CHAR(1), '') ANY_1305,CONVERT(CHAR(1), '') ANY_205,CONVERT(CHAR(1), '') ANY_206,CONVERT(int, 0) ENTRADAS, CONVERT(int, 0) SALIDAS,  ");
                     queryA69.AppendLine("     CONVERT(int, 0) NOTASCREDI,CONVERT(int, 0) CFDI,CONVERT(int, 0) ADMIN,CONVERT(int, 0) ADMINXML,CONVERT(int, -1) ADMINXML_CK,CONVERT(int, -1) BANDERA,  ");
                     queryA69.AppendLine("     CONVERT(int, -1) FACTXML,CONVERT(VARCHAR(5),'')SUCURSALES,CONVERT(VARCHAR(5),'')SUCURSALESXML,CONVERT(int,0) TCLIENTPROV, 2 DIVIORG  ");
@@ -588,8 +587,6 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
             String TablaClientes = _MAESTRA.GetHeaderTableName("CONCLIENT");
             String TablaListaNegra = _MAESTRA.GetHeaderTableName("BLST_ListaNegraIndividual");
 
-            Funciones _Funciones = new Funciones();
-
             String Query = String.Empty;
 
             // FromCHK selects the _CHECK variant of the script.
@@ -605,13 +602,6 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
             Query = Query.Replace("[GLOBAL]", "GLOBAL");
 
 
-            // The replacement hits every "IF NOT EXISTS " in the script, not only the check for
-            // this procedure, and it needs exactly one trailing blank to match. Once
-            // uFillGridListaNegraIndividual_A69_Prov exists, each guard tests whether its
-            // procedure is present instead of whether it is absent.
-            if (_Funciones.VerifyIfStoredExists("uFillGridListaNegraIndividual_A69_Prov", ConnectionString))
-                Query = Query.Replace("IF NOT EXISTS ", "IF EXISTS ");
-
             SqlHelper.ExecuteNonQuery(Query, ConnectionString);
         }
 
@@ -620,7 +610,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
         /// invoice sources (FacturasXML_A69.xml) that the list download brings into the settings' XML folder,
         /// and the settings are written after this step: the install makes the general grid's procedure with
         /// the parameters LoadGridGeneralA69 passes and an empty body, and the download's script writes it. It
-        /// leaves out uFillGridListaNegraIndividual_A69_Prov, whose presence tells that the download's script has run.
+        /// leaves out uFillGridListaNegraIndividual_A69_Prov, which the download's script makes.
         /// </summary>
         public string ProcedureInsertBookA69_CHECK()
         {
@@ -782,7 +772,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 Query.AppendLine(@" PROVCONCAT = Replace(PROVCONCAT COLLATE SQL_Latin1_General_CP1_CI_AS,IND.ESISRFC COLLATE SQL_Latin1_General_CP1_CI_AS,'''''''')");
                 Query.AppendLine(@" FROM [TABLISTANEGRA] IND");
                 Query.AppendLine(@" INNER JOIN [HISPATH] B ON (B.PROVCONCAT COLLATE SQL_Latin1_General_CP1_CI_AS LIKE ''%'' + IND.ESISRFC COLLATE SQL_Latin1_General_CP1_CI_AS + ''%'')");
-                Query.AppendLine(@" WHERE IND.ESISISDELETE = 1000 AND B.CMNRENDD = ''''B'''''); ");
+                Query.AppendLine(@" WHERE IND.ESISISDELETE = 1000 AND B.CMNRENDD = ''B'''; ");
                 Query.AppendLine(@" ");
 
                 Query.AppendLine(@" UPDATE BD SET CMNRENDD = 'B' FROM [TABLISTANEGRA] IND");
@@ -793,7 +783,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 Query.AppendLine(@" SUPPCONCAT = Replace(SUPPCONCAT COLLATE SQL_Latin1_General_CP1_CI_AS,IND.ESISRFC COLLATE SQL_Latin1_General_CP1_CI_AS,'''''''')");
                 Query.AppendLine(@" FROM [TABLISTANEGRA] IND");
                 Query.AppendLine(@" INNER JOIN [HISPATH] B ON (B.SUPPCONCAT COLLATE SQL_Latin1_General_CP1_CI_AS LIKE ''%'' + IND.ESISRFC COLLATE SQL_Latin1_General_CP1_CI_AS + ''%'')");
-                Query.AppendLine(@" WHERE IND.ESISISDELETE = 1000 AND B.CMNRENDD = ''''B'''''); ");
+                Query.AppendLine(@" WHERE IND.ESISISDELETE = 1000 AND B.CMNRENDD = ''B'''; ");
                 Query.AppendLine(@" ");
 
                 Query.AppendLine(@" UPDATE BD SET CMNRENDD = 'B' FROM [TABLISTANEGRA] IND");
@@ -804,7 +794,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 Query.AppendLine(@" SUPPCONCATXML = Replace(SUPPCONCATXML COLLATE SQL_Latin1_General_CP1_CI_AS,IND.ESISRFC COLLATE SQL_Latin1_General_CP1_CI_AS,'''''''')");
                 Query.AppendLine(@" FROM [TABLISTANEGRA] IND");
                 Query.AppendLine(@" INNER JOIN [HISPATH] B ON (B.SUPPCONCATXML COLLATE SQL_Latin1_General_CP1_CI_AS LIKE ''%'' + IND.ESISRFC COLLATE SQL_Latin1_General_CP1_CI_AS + ''%'')");
-                Query.AppendLine(@" WHERE IND.ESISISDELETE = 1000 AND B.CMNRENDD = ''''B'''''); ");
+                Query.AppendLine(@" WHERE IND.ESISISDELETE = 1000 AND B.CMNRENDD = ''B'''; ");
                 Query.AppendLine(@" ");
 
                 Query.AppendLine(@" ALTER TABLE [HISPATH]  CHECK CONSTRAINT ALL;");
@@ -1199,7 +1189,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     Query.AppendLine();
 
                     Query.AppendLine("-- SE CONSULTAN LOS DATOS AGRUPANDO Y SUMANDO EL NUMERO DE COINCIDENCIAS ");
-                    Query.AppendLine("SELECT @DIVISION, @ORIGEN, @SUCURSAL, @RFC, @RAZONSOCIAL, @A69, @F71, @F205, @F206, @A70, @A1305  ");
+                    Query.AppendLine("SELECT A69.DIVISION, A69.ORIGEN, A69.SUCURSAL, A69.RFC, A69.RAZONSOCIAL, A69.A69, A69.F71, A69.F205, A69.F206, A69.A70, A69.A1305  ");
                     Query.AppendLine("FROM " + _Tabla + " A69 (NOLOCK)  ");
                     Query.AppendLine("INNER JOIN BLST_ListaNegraIndividual (NOLOCK) IND ON IND.ESISRFC=A69.RFC ");
                     Query.AppendLine("WHERE IND.ESISISDELETE = 0  ");
@@ -1214,7 +1204,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     // When the header table does not resolve, the fixed name BLST_A69_Consulta is
                     // read instead, with no date filter.
                     Query.AppendLine("SET NOCOUNT ON");
-                    Query.AppendLine("SELECT @DIVISION, @ORIGEN, @SUCURSAL, @RFC, @RAZONSOCIAL, @A69, @F71, @F205, @F206, @A70, @A1305   ");
+                    Query.AppendLine("SELECT A69.DIVISION, A69.ORIGEN, A69.SUCURSAL, A69.RFC, A69.RAZONSOCIAL, A69.A69, A69.F71, A69.F205, A69.F206, A69.A70, A69.A1305   ");
                     Query.AppendLine("FROM BLST_A69_Consulta A69 (NOLOCK) INNER JOIN BLST_ListaNegraIndividual (NOLOCK) IND ON IND.ESISRFC=A69.RFC WHERE IND.ESISISDELETE = 0   ");
 
                     dt = SqlHelper.ExecuteDatatable(Query.ToString(), ConexionSucursales);
@@ -1331,7 +1321,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 Query.AppendLine("'UNION ALL SELECT DISTINCT COND.ESISRFC,COND.ESISNOM,0 AS A69,0 AS A71,0 AS A205,0 AS A206,0 AS A70,1 AS A1305 '+ ");
                 Query.AppendLine("'FROM INPSALIDAS SAL '+ ");
                 Query.AppendLine("'INNER JOIN BLST_ListaNegraIndividual COND ON COND.ESISRFC=SAL.RAZONSOCIALNOMBRE COLLATE SQL_Latin1_General_CP1_CI_AS '+ ");
-                Query.AppendLine("'WHERE COND.ESISISDELETE=0 '  ");
+                Query.AppendLine("'WHERE COND.ESISISDELETE=0 '  + ");
                 Query.AppendLine("'UNION ALL SELECT DISTINCT COND.ESISRFC,COND.ESISNOM,0 AS A69,0 AS A71,0 AS A205,0 AS A206,0 AS A70,1 AS A1305 '+ ");
                 Query.AppendLine("'FROM mgwSalidas SAL '+ ");
                 Query.AppendLine("'INNER JOIN BLST_ListaNegraIndividual COND ON COND.ESISRFC=SAL.RAZONSOCIALNOMBRE COLLATE SQL_Latin1_General_CP1_CI_AS '+ ");
@@ -1339,7 +1329,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 Query.AppendLine("'UNION ALL SELECT DISTINCT COND.ESISRFC,COND.ESISNOM,0 AS A69,0 AS A71,0 AS A205,0 AS A206,0 AS A70,1 AS A1305 '+ ");
                 Query.AppendLine("'FROM INPSALIDAS SAL '+ ");
                 Query.AppendLine("'INNER JOIN BLST_ListaNegraIndividual COND ON COND.ESISRFC=SAL.RELACIONADA COLLATE SQL_Latin1_General_CP1_CI_AS '+ ");
-                Query.AppendLine("'WHERE COND.ESISISDELETE=0 '  ");
+                Query.AppendLine("'WHERE COND.ESISISDELETE=0 '  + ");
                 Query.AppendLine("'UNION ALL SELECT DISTINCT COND.ESISRFC,COND.ESISNOM,0 AS A69,0 AS A71,0 AS A205,0 AS A206,0 AS A70,1 AS A1305 '+ ");
                 Query.AppendLine("'FROM mgwSalidas SAL '+ ");
                 Query.AppendLine("'INNER JOIN BLST_ListaNegraIndividual COND ON COND.ESISRFC=SAL.RELACIONADA COLLATE SQL_Latin1_General_CP1_CI_AS '+ ");
