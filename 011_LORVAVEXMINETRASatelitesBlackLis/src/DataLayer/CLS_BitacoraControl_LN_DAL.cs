@@ -392,7 +392,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
                     // Each detail is sent with the same five fields that Insert uses, in the same
                     // order.
-                    foreach (var detalle in BitacoraControl_LN.Detalles)
+                    foreach (var detalle in BitacoraControl_LN.Detalles ?? new List<CLS_BitacoraControl_LNDET_Info>())
                     {
                         lstdfldVals = new List<CLS_FieldValues>();
 
@@ -492,7 +492,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
                     // Unlike Insert, this always passes a detail list to UpdateinBook, even an
                     // empty one.
-                    foreach (var detalle in BitacoraControl_LN.Detalles)
+                    foreach (var detalle in BitacoraControl_LN.Detalles ?? new List<CLS_BitacoraControl_LNDET_Info>())
                     {
                         lstdfldVals = new List<CLS_FieldValues>();
                         lstdfldVals.Add(new CLS_FieldValues("ArticuloLocal", detalle.ArticuloLocal, ModEnums.FieldType.STRING));
@@ -591,7 +591,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     sb.AppendLine("[Estatus],  ");
                     sb.AppendLine("[NoControl]  ");
                     sb.AppendLine("FROM " + this._BitacoraBook + "  ");
-                    sb.AppendLine("WHERE Id = (SELECT MAX(id) FROM " + this._BitacoraDetailBook + ")");
+                    sb.AppendLine("WHERE Id = (SELECT MAX(id) FROM " + this._BitacoraBook + ")");
 
                     return
                         SqlHelper.ExecuteDatatable(sb.ToString(), ConnectionString);
@@ -684,7 +684,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                     sb.AppendLine("WHERE NoControl = '" + noControl + "' ");
                     // Only rows with Estatus 'C' are considered.
                     sb.AppendLine("AND Estatus = 'C' ");
-                    sb.AppendLine("AND Id <> (SELECT MAX(Id) FROM " + this._BitacoraDetailBook + ") ");
+                    sb.AppendLine("AND Id <> (SELECT MAX(Id) FROM " + this._BitacoraBook + ") ");
                     // TOP 1 with a descending Id order gives the highest-Id row that passes the
                     // filters, or no rows at all.
                     sb.AppendLine("ORDER BY Id DESC");
@@ -840,9 +840,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
                 return null;
             }
-            catch
+            catch (Exception exc)
             {
-                return null;
+                if (string.IsNullOrEmpty(this._BitacoraDetailBook))
+                {
+                    return null;
+                }
+
+                throw new Exception(exc.Message);
             }
         }
 
