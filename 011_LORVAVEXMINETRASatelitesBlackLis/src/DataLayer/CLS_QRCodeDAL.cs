@@ -130,7 +130,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                 Command.Connection = Connect;
                 Command.CommandType = CommandType.Text;
 
-                SQL.AppendLine("#Transact");
+                SQL.AppendLine("-- Transact");
                 SQL.AppendLine("DECLARE @IdDef INT;");
                 SQL.AppendLine("DECLARE @L_Descripcion VARCHAR(8000);");
                 SQL.AppendLine(string.Format(@"-- {0}", BookName));
@@ -219,7 +219,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
                                                        WHERE ComprobanteBookId = @ComprobanteBookId
 	                                                     AND ComprobanteId = @ComprobanteId
                                                          AND Direction = @Direction;",
-                                            HeaderTableName, String.Format(DateTime.Now.Date.ToString(), @"yyyy-MM-dd HH:mm:ss.fff=TC System"));
+                                            HeaderTableName, String.Format(System.Globalization.CultureInfo.InvariantCulture, @"{0:yyyy-MM-dd HH:mm:ss.fff}=TC System", DateTime.Now));
 
                 Command.Parameters.Add(new SqlParameter("@ComprobanteBookId", SqlDbType.Float, 50, "ComprobanteBookId"));
                 Command.Parameters.Add(new SqlParameter("@ComprobanteId", SqlDbType.Float, 50, "ComprobanteId"));
