@@ -124,7 +124,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Comprobantes
                 // Duplicate parent values and child rows without a parent are accepted.
                 DataRelation relationUUIDS = new DataRelation("TablaRelacion",
                     TablaRELACION.Columns["UUID"],
-                    TablaCFDI.Columns["Rfc_Emisor"],
+                    TablaCFDI.Columns["UUID"],
                     false);
                 DataSource.Relations.Add(relationUUIDS);
 
@@ -377,15 +377,15 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Comprobantes
                         CondicionesPago.AppendLine("     FROM " + TablaPago + " P ( NOLOCK ) WHERE P.ID_Comprob_Fiscal = D.Id ) AND NOT EXISTS ( SELECT 1 ");
                         CondicionesPago.AppendLine("     FROM " + NombreTablaPagos + " T ( NOLOCK ) WHERE T.ID_Comprob_Fiscal = D.Id ");
                         CondicionesPago.AppendLine(" ) ");
-                        // The Id column takes UUID in the first branch and D.Id in the second
-                        // here. The default module swaps the two.
-                        CampoId = "UUID";
+                        // The Id column takes the numeric D.Id in both branches here, and the
+                        // default module does the same with D.ID.
+                        CampoId = "D.Id";
                         break;
                     default: //Defaul - Other
                         NombreTablaEncabezado = ObjMaestra.GetHeaderTableName(NombreTablaJettaCFDIComprobFiscalD);
                         TablaPago = ObjMaestra.GetHeaderTableName(NombreTablaJettaCFDIComprobFiscalTimbrado);
                         NombreTablaPagos = ObjMaestra.GetHeaderTableName(NombreTablaJettaCFDIComprobFiscalConImpuortesD);
-                        CampoIdPago = "D.UUID";
+                        CampoIdPago = "D.ID";
                         CampoFechaSolicitud = " RIGHT(YEAR(Fecha),2) + RIGHT(REPLICATE('0',2) + CAST(MONTH(Fecha) AS VARCHAR),2) + RIGHT(REPLICATE('0',2) + CAST(DAY(Fecha) AS VARCHAR),2) + RIGHT(REPLICATE('0',2)+ CAST(DATEPART(hh,Fecha) AS VARCHAR(2)),2) + RIGHT(REPLICATE('0',2)+ CAST(DATEPART(mi,Fecha) AS VARCHAR(2)),2) + RIGHT(REPLICATE('0',2)+ CAST(DATEPART(ss,Fecha) AS VARCHAR(2)),2) AS FechaSolicitud";
                         CampoRfc = " (CASE WHEN LEN(Rfc) < 12 THEN 'XAXX010101ABC' ELSE Rfc END) AS Rfc";
                         CondicionesPago.AppendLine("     FROM " + TablaPago + " P ( NOLOCK ) WHERE P.ID_Comprob_Fiscal = D.ID ) AND NOT EXISTS ( SELECT 1 ");
