@@ -266,7 +266,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Digitalizador
                 // As in Update, int.MinValue means no table name was found for
                 // "BookNameOfDigitalization".
                 if (!string.IsNullOrEmpty(strTable))
-                    ret = Convert.ToInt32( SqlHelper.ExecuteScalar(string.Format("DELETE {0} WHERE Id = {1}", strTable, id), ConnectionString));
+                    ret = Convert.ToInt32( SqlHelper.ExecuteScalar(string.Format("DELETE {0} WHERE Id = {1}; SELECT @@ROWCOUNT", strTable, id), ConnectionString));
                 else
                     ret = int.MinValue;
             }
@@ -324,7 +324,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Digitalizador
                             DocInfo.IdSec = DocId;
                             DocInfo.ProgramSec = BookName;
                             lstFileAttachInfo = objBLL.SimpleHelpFindBy(DocInfo);
-                            FileStream objfilestream = new System.IO.FileStream(objFile.FullName, FileMode.OpenOrCreate, FileAccess.Read);
+                            using (FileStream objfilestream = new System.IO.FileStream(objFile.FullName, FileMode.OpenOrCreate, FileAccess.Read))
+                            {
                             byte[] bytes = new byte[objfilestream.Length];
                             int intBytes = Convert.ToInt32(objfilestream.Length);
                             objfilestream.Read(bytes, 0, intBytes);
@@ -341,6 +342,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Digitalizador
                             // Today carries the local date with a midnight time.
                             DocInfo.AttachDate = System.DateTime.Today;
                             objfilestream.Close();
+                            }
                             // Only one attachment is kept per document and book name. When the
                             // lookup finds one, the first match is deleted and the new file is
                             // inserted in its place, so the returned id is a new one.
