@@ -108,8 +108,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
         }
 
         /// <summary>
-        /// Maps only the defined columns, not IdBook, Folio or NUsuario. Any failure is caught here
-        /// and not passed to the caller.
+        /// Maps only the defined columns, not IdBook, Folio or NUsuario. Any failure is passed to
+        /// the caller.
         /// </summary>
         public void BulkIns(DataTable dt, string TableName, DataSet ds, SqlConnection _Connect)
         {
@@ -127,7 +127,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
                     bulkCopy.Close();
                 }
             }
-            catch (Exception) { }
+            catch (Exception ex) { throw new Exception("ERROR EN BulkIns: " + ex.Message); }
         }
 
         /// <summary>
@@ -326,7 +326,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
                     colum = string.Empty;
                 }
 
-                ColumStr = ColumStr.Substring(0, ColumStr.Length - 1);
+                ColumStr = ColumStr.Substring(1);
 
                 return ColumStr;
             }
@@ -522,10 +522,10 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
                     BulkIns(dtStructureLN, sTableName, ds, sNewConn);
 
                     // Each CSV row gets the current counter as its folio and then the counter is
-                    // increased, so it ends one past the last folio; the book total is set one
-                    // higher again. With 3 data rows the folios are 1, 2 and 3, iTotalRegistros
-                    // ends at 4 and TotalFolios is set to 5.
-                    UpdateFolioActual(BookName, iTotalRegistros + 1, sNewConn);
+                    // increased, so it ends one past the last folio; the book total is set to the
+                    // last folio. With 3 data rows the folios are 1, 2 and 3, iTotalRegistros
+                    // ends at 4 and TotalFolios is set to 3.
+                    UpdateFolioActual(BookName, iTotalRegistros - 1, sNewConn);
                 }
             }
             catch (Exception ex)
@@ -633,9 +633,9 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
 
                 dtExiste = SqlHelper.ExecuteDatatable(str.ToString(), ConnectionString);
 
-                if (dtExiste.Columns.Count > 12)
+                if (dtExiste.Rows.Count > 0 && dtExiste.Rows[0]["ObjectID"] != DBNull.Value)
                 {
-                    var strFecha = new StringBuilder("SELECT CONVERT(nvarchar, MIN(T.FDOF), 103) FechaInicio ");
+                    var strFecha = new StringBuilder("SELECT CONVERT(nvarchar, MIN(T.FDOF), 103) FechaInicio FROM " + CLS_DownloadDAL.BookNameLN69B + " T");
 
                     strFecha.AppendLine();
 
@@ -677,7 +677,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
 
                 dtExiste = SqlHelper.ExecuteDatatable(str.ToString(), ConnectionString);
 
-                if (dtExiste.Columns.Count > 12)
+                if (dtExiste.Rows.Count > 0 && dtExiste.Rows[0]["ObjectID"] != DBNull.Value)
                 {
                     // MIN gives the earliest ConsultaAlSAT; style 103 formats it as dd/mm/yyyy. On
                     // an empty table MIN is null and the returned string is empty.
@@ -723,7 +723,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
 
                 dtExiste = SqlHelper.ExecuteDatatable(str.ToString(), ConnectionString);
 
-                if (dtExiste.Columns.Count > 12)
+                if (dtExiste.Rows.Count > 0 && dtExiste.Rows[0]["ObjectID"] != DBNull.Value)
                 {
                     // MIN gives the earliest ConsultaAlSAT; style 103 formats it as dd/mm/yyyy. On
                     // an empty table MIN is null and the returned string is empty.
@@ -854,9 +854,9 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download
                     colum = string.Empty;
                 }
 
-                ColumStr = ColumStr.Substring(0, ColumStr.Length - 1);
+                ColumStr = ColumStr.Substring(1);
 
-                SqlHelper.ExecuteDatatable("CREATE TABLE " + TableName + "(Id INT NOT NULL" + ColumStr + ")", Connection);
+                SqlHelper.ExecuteDatatable("CREATE TABLE " + TableName + "(Id INT NOT NULL," + ColumStr + ")", Connection);
 
                 return string.Empty;
             }
