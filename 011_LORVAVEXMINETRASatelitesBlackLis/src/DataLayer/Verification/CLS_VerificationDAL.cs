@@ -70,6 +70,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Verification
                 drError["Existe_RFC"] = true;
                 drError["Error"] = true;
                 drError["Info"] = ex.Message.ToString();
+                dtFinal.Rows.Add(drError);
 
                 dtFinal.TableName = "TblArticle69";
 
@@ -107,6 +108,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Verification
                 drError["Existe_RFC"] = true;
                 drError["Error"] = true;
                 drError["Info"] = ex.Message.ToString();
+                dtFinal.Rows.Add(drError);
 
                 dtFinal.TableName = "TblArticle69";
 
@@ -234,12 +236,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Verification
             catch (Exception ex)
             {
 
+                dtFinal = EstructuraArticulo(DirXML);
                 DataRow drError = dtFinal.NewRow();
 
                 drError[1] = string.Empty;
                 drError["Existe_RFC"] = true;
                 drError["Error"] = true;
                 drError["Info"] = ex.Message.ToString();
+                dtFinal.Rows.Add(drError);
 
                 return dtFinal;
 
@@ -289,12 +293,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Verification
             catch (Exception ex)
             {
 
+                dtFinal = EstructuraArticulo(DirXML);
                 DataRow drError = dtFinal.NewRow();
 
                 drError[1] = string.Empty;
                 drError["Existe_RFC"] = true;
                 drError["Error"] = true;
                 drError["Info"] = ex.Message.ToString();
+                dtFinal.Rows.Add(drError);
 
                 return dtFinal;
 
@@ -534,6 +540,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Verification
                 sbReportes.AppendLine("DROP TABLE  #joinOUs");
                 sbReportes.AppendLine("TRUNCATE TABLE #joinTDs");
                 sbReportes.AppendLine("DROP TABLE  #joinTDs");
+                sbReportes.AppendLine("TRUNCATE TABLE #join");
+                sbReportes.AppendLine("DROP TABLE  #join");
 
                 DataTable dt000 = SqlHelper.ExecuteDatatable(sbReportes.ToString(), Connection, 999);
 
