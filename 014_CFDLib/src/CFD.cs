@@ -140,7 +140,14 @@ namespace CFDLib
                 cfdResult.CadenaOriginal = comprobante.CadenaOriginal;
 
                 // Generar el archivo XML
-                comprobante.Sello = cryptography.EncryptData(comprobante.CadenaOriginal, privateKeyPath);
+                if (comprobante.Fecha.Year >= 2011)
+                {
+                    comprobante.Sello = cryptography.EncryptDataSHA1(comprobante.CadenaOriginal, privateKeyPath);
+                }
+                else
+                {
+                    comprobante.Sello = cryptography.EncryptData(comprobante.CadenaOriginal, privateKeyPath);
+                }
                 cfdResult.Sello = comprobante.Sello;
 
                 cfdResult.Xml = cfdFactory.GeneraArchivoXml(comprobante, 2, configuracion);
