@@ -115,8 +115,8 @@ namespace CFDLib
         }
 
         /// <summary>
-        /// Stamps an invoice through this provider. Production stores the returned XML; test mode
-        /// only checks for an error flag.
+        /// Stamps an invoice through this provider. Test and production both store the returned
+        /// XML.
         /// </summary>
         public CfdEntity CertifyInvoiceWithFactureHoy(ComprobanteEntity Comprobante, CfdEntity cfd, ConfiguracionEntity Configuration, string UserName, string Password, bool EnProduccion, int IdLicencia, int IdProyecto)
         {
@@ -140,12 +140,14 @@ namespace CFDLib
 
                     using (WsEmisionTimbradoService CertificationService = new WsEmisionTimbradoService())
                     {
-                        // In test mode only the error flag is checked. The response XML is not
-                        // stored, so the UUID check below runs on the CFDXML that was sent.
+                        // In test mode the response XML is stored the same way as in production,
+                        // so the UUID check below runs on the returned document.
                         CFDIFactureHoy.wsResponseBO result = CertificationService.EmitirTimbrarTest("TEST_USER_PLACEHOLDER", "TEST_PASSWORD_PLACEHOLDER", idCliente, cfd.Xml);
 
                         if (result.isError)
                             throw new Exception(string.Format("Ocurrio un error al intentar certificar el CFD:\n\n{0}", result.message));
+                        WriteFile(Path, result.XML);
+                        cfd.CFDXML = ReadTextFile(Path);
                     } 
                 }
                 //Ambiente Productivo
@@ -203,8 +205,8 @@ namespace CFDLib
         }
 
         /// <summary>
-        /// Stamps an invoice through this provider, with an optional proxy. It returns cfd even
-        /// when no stamped XML came back.
+        /// Stamps an invoice through this provider, with an optional proxy. In test mode it returns
+        /// cfd even when no stamped XML came back.
         /// </summary>
         public CfdEntity CertifyInvoiceWithInvoiceOne(ComprobanteEntity Comprobante, CfdEntity cfd, ConfiguracionEntity Configuration, string UserName, string Password, bool EnProduccion, int IdLicencia, int IdProyecto)
         {
@@ -228,19 +230,19 @@ namespace CFDLib
                 string usuario = "PAC_USER_PLACEHOLDER";
                 string contraseña = "PAC_PASSWORD_PLACEHOLDER";
 
-                // This provider never raises an error. If the result is null or its Xml is empty,
-                // CFDXML stays the unstamped text. There is no UUID check afterwards, so
-                // TimbreFiscalDigital is read from whatever CFDXML holds.
+                // This provider never raises an error. In production a null result or empty Xml
+                // raises one here; in test mode CFDXML stays the unstamped text. There is no UUID
+                // check afterwards, so TimbreFiscalDigital is read from whatever CFDXML holds.
                 using (TimbreCFDI CertificationService = new TimbreCFDI())
                 {
                     if (EnProduccion)
                     {
-                        // Convert.ToInt16 limits ProxyPort to 32767. A larger port number throws
-                        // OverflowException before any request is made.
+                        // ProxyPort is read with Convert.ToInt32, so the whole port range is
+                        // accepted.
                         if (Configuration.IsProxy)
                         {
                             NetworkCredential credentials = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                            WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                             proxy.Credentials = credentials;
                             CertificationService.Proxy = proxy;
                         }
@@ -249,13 +251,15 @@ namespace CFDLib
                         {
                             cfd.CFDXML = result.Xml;
                         }
+                        else
+                            throw new Exception("Ocurrio un error al intentar certificar el CFD:\n\nNo se recibio el CFDI timbrado");
                     }
                     else
                     {
                         if (Configuration.IsProxy)
                         {
                             NetworkCredential credentials = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                            WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                             proxy.Credentials = credentials;
                             CertificationService.Proxy = proxy;
                         }
@@ -319,8 +323,8 @@ namespace CFDLib
 
                 cfd.CFDXML = cfd.CFDXML.Replace("xsi:schemaLocation=\"http://www.sat.gob.mx/cfd/3 http://www.sat.gob.mx/sitio_internet/cfd/3/cfdv32.xsd http://www.sat.gob.mx/ComercioExterior11 http://www.sat.gob.mx/sitio_internet/cfd/ComercioExterior11/ComercioExterior11.xsd\"", "xsi:schemaLocation=\"http://www.sat.gob.mx/cfd/3 http://www.sat.gob.mx/sitio_internet/cfd/3/cfdv32.xsd\"").Trim();
 
-                // If CompressCFDI returns false, no service is called. CFDXML stays unstamped and
-                // TimbreFiscalDigital is read from it with no UUID check.
+                try
+                {
                 if (CompressCFDI(zippedXmlPath, cfd.CFDXML.Trim(), cfdiXml))
                 {
                     byte[] zipped = GetFileAsByteArray(cfdiXml);
@@ -331,7 +335,7 @@ namespace CFDLib
                             if (Configuration.IsProxy)
                             {
                                 NetworkCredential credentials = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                                 proxy.Credentials = credentials;
                                 ediService.Proxy = proxy;
                             }
@@ -348,7 +352,7 @@ namespace CFDLib
                             if (Configuration.IsProxy)
                             {
                                 NetworkCredential credentials = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                                 proxy.Credentials = credentials;
                                 ediService.Proxy = proxy;
                             }
@@ -360,9 +364,10 @@ namespace CFDLib
                     }
                 }
                 cfd.TimbreFiscalDigital = facturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
-
-                // Cleanup runs only after the response was read. An exception earlier in the
-                // method leaves these files on disk.
+                }
+                finally
+                {
+                // Cleanup runs whether or not the steps above succeeded.
                 try
                 {
                     if (System.IO.File.Exists(cfdiXml))
@@ -380,6 +385,7 @@ namespace CFDLib
                 catch (Exception ex)
                 {
                     Console.WriteLine(ex.Message);
+                }
                 }
 
                 if (EnProduccion)
@@ -423,9 +429,9 @@ namespace CFDLib
                     {
                         CFDISolucionFactibleTest.CFDICertificacion CertificationResult = CertificationService.timbrar("TEST_USER_PLACEHOLDER", "TEST_PASSWORD_PLACEHOLDER", XmlData, false, true);
 
-                        // Only the first entry of resultados is used. An empty array makes the
-                        // index throw instead of producing the formatted message.
-                        if (CertificationResult.resultados != null && CertificationResult.resultados[0] != null)
+                        // Only the first entry of resultados is used. An empty array produces the
+                        // formatted message.
+                        if (CertificationResult.resultados != null && CertificationResult.resultados.Length > 0 && CertificationResult.resultados[0] != null)
                         {
                             CFDISolucionFactibleTest.CFDIResultadoCertificacion[] resultados = CertificationResult.resultados;
                             if (resultados[0].cfdiTimbrado != null)
@@ -446,7 +452,7 @@ namespace CFDLib
                     {
                         CFDISolucionFactible.CFDICertificacion CertificationResult = CertificationService.timbrar(Configuration.UsuarioPAC, Configuration.PasswordPAC, XmlData, false, true);
 
-                        if (CertificationResult.resultados != null && CertificationResult.resultados[0] != null)
+                        if (CertificationResult.resultados != null && CertificationResult.resultados.Length > 0 && CertificationResult.resultados[0] != null)
                         {
                             CFDISolucionFactible.CFDIResultadoCertificacion[] resultados = CertificationResult.resultados;
                             // A present first result with a null cfdiTimbrado is a rejection, and
@@ -482,8 +488,8 @@ namespace CFDLib
         }
 
         /// <summary>
-        /// Stamps a retention document. As with the invoice method for this provider, only
-        /// production stores the returned XML.
+        /// Stamps a retention document. As with the invoice method for this provider, both test and
+        /// production store the returned XML.
         /// </summary>
         public CfdEntity CertifyRetencionWithFactureHoy(RetencionesEntity Comprobante, CfdEntity cfd, ConfiguracionEntity Configuration, string UserName, string Password, bool EnProduccion, int IdLicencia, int IdProyecto)
         {
@@ -514,6 +520,8 @@ namespace CFDLib
 
                         if (result.isError)
                             throw new Exception(string.Format("Ocurrio un error al intentar certificar el CFD:\n\n{0}", result.message));
+                        WriteFile(Path, result.XML);
+                        cfd.CFDXML = ReadTextFile(Path);
                     }
                 }
                 //Ambiente Productivo
