@@ -49,10 +49,11 @@ namespace CFDLib
                 w.WriteString("http://www.w3.org/2001/XMLSchema-instance");
                 w.WriteEndAttribute();
 
+                bool registroAduanaDeclarado = false;
                 //Comprobante 3.3 Requiere registros para complementos adicionales
                 if (comprobante.Conceptos != null)
                 {
-                    // The registroaduana prefix is declared only when some concept with
+                    // The registroaduana prefix is declared here when some concept with
                     // RegistroAduana also carries PorCuentadeTerceros. The break stops after the
                     // first match, so the attribute is written at most once however many concepts
                     // qualify.
@@ -69,11 +70,21 @@ namespace CFDLib
                                     w.WriteStartAttribute("xmlns:registroaduana");
                                     w.WriteString("http://www.sat.gob.mx/registroaduana");
                                     w.WriteEndAttribute();
+                                    registroAduanaDeclarado = true;
                                     break;
                                 }
                             }
                         }
                     }
+                }
+                //Registro de aduana para vehiculos
+                if (!registroAduanaDeclarado && comprobante.Complemento != null &&
+                    ((comprobante.Complemento.VehiculoUsado != null && !string.IsNullOrEmpty(comprobante.Complemento.VehiculoUsado.AduanaNumero)) ||
+                     (comprobante.Complemento.VentaVehiculos != null && !string.IsNullOrEmpty(comprobante.Complemento.VentaVehiculos.AduanaNumero))))
+                {
+                    w.WriteStartAttribute("xmlns:registroaduana");
+                    w.WriteString("http://www.sat.gob.mx/registroaduana");
+                    w.WriteEndAttribute();
                 }
                 if (comprobante.Complemento != null && comprobante.Complemento.ImpuestosLocales != null)
                 {
@@ -102,9 +113,9 @@ namespace CFDLib
                     w.WriteString("http://www.sat.gob.mx/nomina12");
                     w.WriteEndAttribute();
                 }
-                // This block is independent of the NominaEntity12 check above. Each condition that
-                // holds writes its own xmlns:nomina12 attribute.
-                if (comprobante.Complemento != null && comprobante.Complemento.Nomina12 != null)
+                // This block writes xmlns:nomina12 only when the NominaEntity12 check above did
+                // not already write it.
+                if (comprobante.Complemento != null && comprobante.Complemento.Nomina12 != null && comprobante.Complemento.NominaEntity12 == null)
                 {
                     w.WriteStartAttribute("xmlns:nomina12");
                     w.WriteString("http://www.sat.gob.mx/nomina12");
@@ -1707,13 +1718,12 @@ namespace CFDLib
 
                                     if (n1.Receptor.SubContrataciones != null && n1.Receptor.SubContrataciones.Count > 0)
                                     {
-                                        // The attributes of every subcontracting entry are written
-                                        // onto the one nomina12:SubContratacion element opened
-                                        // here.
-                                        w.WriteStartElement("nomina12:SubContratacion");
-
+                                        // Each subcontracting entry is written as its own
+                                        // nomina12:SubContratacion element.
                                         foreach (Entities.Complementos.Nomina12.SubContratacionEntity subContratacion in n1.Receptor.SubContrataciones)
                                         {
+                                            w.WriteStartElement("nomina12:SubContratacion");
+
                                             w.WriteStartAttribute("RfcLaboral");
                                             w.WriteString(subContratacion.RfcLabora.Trim());
                                             w.WriteEndAttribute();
@@ -1721,9 +1731,9 @@ namespace CFDLib
                                             w.WriteStartAttribute("PorcentajeTiempo");
                                             w.WriteString(subContratacion.PorcentajeTiempo.ToString(decimales).Replace(",", String.Empty));
                                             w.WriteEndAttribute();
-                                        }
 
-                                        w.WriteEndElement();
+                                            w.WriteEndElement();
+                                        }
                                     }
                                     w.WriteEndElement();
                                 }
@@ -2457,8 +2467,8 @@ namespace CFDLib
                                 w.WriteEndAttribute();
                                 w.WriteStartAttribute("fecha");
                                 // The customs registry inside the used-vehicle complement uses the
-                                // registroaduana prefix. That prefix is declared on the root only
-                                // under the third-party condition above.
+                                // registroaduana prefix. That prefix is declared on the root when
+                                // a customs number is present.
                                 w.WriteString(vc.AduanaFecha.ToString("yyyy-MM-dd"));
                                 w.WriteEndAttribute();
                                 if (!string.IsNullOrEmpty(vc.Aduana))
