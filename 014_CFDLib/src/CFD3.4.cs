@@ -198,9 +198,15 @@ namespace CFDLib
         public Boolean CompressCFDI(String SourceFileName, String Content, String TargetZipFile)
         {
             ZipFile zipFile = new ZipFile();
-            ZipEntry zipEntry = zipFile.AddEntry(SourceFileName, Content, Encoding.UTF8);
-            zipFile.Save(TargetZipFile);
-            zipFile.Dispose();
+            try
+            {
+                ZipEntry zipEntry = zipFile.AddEntry(SourceFileName, Content, Encoding.UTF8);
+                zipFile.Save(TargetZipFile);
+            }
+            finally
+            {
+                zipFile.Dispose();
+            }
             return true;
         }
 
@@ -208,21 +214,26 @@ namespace CFDLib
         {
             ZipFile zipFile = ZipFile.Read(SourceZIPFile);
             String fileName = String.Empty;
-            if (zipFile.Entries.Count > 0)
+            try
             {
-                foreach (ZipEntry entry in zipFile.Entries)
+                if (zipFile.Entries.Count > 0)
                 {
-                    fileName = entry.FileName;
-                    if (!CFD3.IsWithinFolder(Directory.GetCurrentDirectory(), fileName))
+                    foreach (ZipEntry entry in zipFile.Entries)
                     {
-                        zipFile.Dispose();
-                        throw new IOException(String.Format("The zip entry '{0}' resolves outside the extraction folder.", fileName));
+                        fileName = entry.FileName;
+                        if (!CFD3.IsWithinFolder(Directory.GetCurrentDirectory(), fileName))
+                        {
+                            throw new IOException(String.Format("The zip entry '{0}' resolves outside the extraction folder.", fileName));
+                        }
+                        entry.Extract(ExtractExistingFileAction.OverwriteSilently);
+                        break;
                     }
-                    entry.Extract(ExtractExistingFileAction.OverwriteSilently);
-                    break;
                 }
             }
-            zipFile.Dispose();
+            finally
+            {
+                zipFile.Dispose();
+            }
             return fileName;
         }
 
