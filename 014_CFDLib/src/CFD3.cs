@@ -162,6 +162,8 @@ namespace CFDLib
                 String zipResponse = String.Format("{0}.zip", responseName);
                 String outXmlFilePath = String.Format("{0}.xml", responseName);
                 cfd.CFDXML = cfd.CFDXML.Replace("<Comprobante", "<cfdi:Comprobante").Trim();
+                try
+                {
                 if (CompressCFDI(xmlFilePath, cfd.CFDXML.Trim(), zipFilePath))
                 {
                     byte[] data = GetFileAsByteArray(zipFilePath);
@@ -180,8 +182,7 @@ namespace CFDLib
                             if (Configuration.IsProxy)
                             {
                                 NetworkCredential cred = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                                // Convert.ToInt16 throws for ports above 32767.
-                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                                 proxy.Credentials = cred;
                                 service.Proxy = proxy;
                             }
@@ -193,7 +194,7 @@ namespace CFDLib
                             if (Configuration.IsProxy)
                             {
                                 NetworkCredential cred = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                                WebProxy proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                                 proxy.Credentials = cred;
                                 service.Proxy = proxy;
                             }
@@ -216,11 +217,12 @@ namespace CFDLib
                     }
                 }
 
-                // If compression fails, no request is sent and the stamp is read from the
-                // unstamped XML.
+                // The stamp is read from the returned XML.
                 cfd.TimbreFiscalDigital = FacturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
-
-                //Delete the temporal files...
+                }
+                finally
+                {
+                //Delete the temporal files, also when a step above failed...
                 try
                 {
                     // Failures while deleting are only written to the console, so a stamped
@@ -236,6 +238,7 @@ namespace CFDLib
                 }
                 catch (Exception ex)
                 { Console.WriteLine(ex.Message); }
+                }
 
                 // Central registration runs only in production with SendToMinetra set, and after
                 // the stamp has been read.
@@ -460,9 +463,9 @@ namespace CFDLib
                         // takes UsuarioPAC and PasswordPAC from configuration.
                         CFDLib.CFDISolucionFactibleTest.CFDICertificacion certificacion = ws_cert.timbrar("<SOLUCION_FACTIBLE_DEMO_USER>", "<SOLUCION_FACTIBLE_DEMO_TOKEN>", xmlcomprobante, false, true);
 
-                        // Only the first result is read. An empty results array makes the index
-                        // throw instead of taking the error branch.
-                        if (null != certificacion.resultados && null != certificacion.resultados[0])
+                        // Only the first result is read. An empty results array takes the error
+                        // branch.
+                        if (null != certificacion.resultados && certificacion.resultados.Length > 0 && null != certificacion.resultados[0])
                         {
                             if (certificacion.resultados[0].cfdiTimbrado != null)
                             {
@@ -485,7 +488,7 @@ namespace CFDLib
                     {
                         CFDLib.CFDISolucionFactible.CFDICertificacion certificacion = ws_cert.timbrar(Configuration.UsuarioPAC, Configuration.PasswordPAC, xmlcomprobante, false, true);
 
-                        if (null != certificacion.resultados && null != certificacion.resultados[0])
+                        if (null != certificacion.resultados && certificacion.resultados.Length > 0 && null != certificacion.resultados[0])
                         {
                             CFDLib.CFDISolucionFactible.CFDIResultadoCertificacion[] results = certificacion.resultados;
                             if (results[0].cfdiTimbrado != null)
