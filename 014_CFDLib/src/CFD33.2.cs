@@ -269,9 +269,9 @@ namespace CFDLib
                 xmlMemoryWriter.WriteStartAttribute(ToolsCFD.Certificado);
                 xmlMemoryWriter.WriteString(comprobante.Certificado.Trim());
                 xmlMemoryWriter.WriteEndAttribute();
-                // CondicionesDePago is written only when a Complemento object exists and it has no
-                // RecepcionPagos. With no Complemento at all, the attribute is never written.
-                if (!string.IsNullOrEmpty(comprobante.CondicionesDePago) && (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos == null))
+                // CondicionesDePago is written only when there is no Complemento object or it has
+                // no RecepcionPagos.
+                if (!string.IsNullOrEmpty(comprobante.CondicionesDePago) && (comprobante.Complemento == null || comprobante.Complemento.RecepcionPagos == null))
                 {
                     xmlMemoryWriter.WriteStartAttribute(ToolsCFD.Attr_CondicionesPago);
                     xmlMemoryWriter.WriteString(comprobante.CondicionesDePago.Trim());
@@ -1032,14 +1032,14 @@ namespace CFDLib
                                 xmlMemoryWriter.WriteString(comprobante.Impuestos.TotalImpuestosRetenidos.ToString(importesFormat).Replace(ToolsCFD.DOT, string.Empty));
                                 xmlMemoryWriter.WriteEndAttribute();
                             }
-                            if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado.Count > 0)
+                            if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0)
                             {
                                 xmlMemoryWriter.WriteStartAttribute(ToolsCFD.Comprobante_TotalImpuestosTrasladados);
                                 xmlMemoryWriter.WriteString(comprobante.Impuestos.TotalImpuestosTraslados.ToString(importesFormat).Replace(ToolsCFD.DOT, string.Empty));
                                 xmlMemoryWriter.WriteEndAttribute();
                             }
                             // retenciones
-                            if (comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion.Count > 0)
+                            if (comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null && comprobante.Impuestos.Retenciones.Retencion.Count > 0)
                             {
                                 // At document level, withholdings come before transfers, and each
                                 // withholding carries only Impuesto and Importe.
@@ -1058,7 +1058,7 @@ namespace CFDLib
                                 xmlMemoryWriter.WriteEndElement();
                             }
                             // traslados
-                            if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado.Count > 0)
+                            if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0)
                             {
                                 xmlMemoryWriter.WriteStartElement(ToolsCFD.Concepto_ConceptosConceptoImpuestosTraslados);
                                 foreach (Traslado traslado in comprobante.Impuestos.Traslados.Traslado)
@@ -1388,11 +1388,10 @@ namespace CFDLib
                                     xmlMemoryWriter.WriteEndAttribute();
                                     if (nominaEntity.Receptor.SubContrataciones != null && nominaEntity.Receptor.SubContrataciones.Count > 0)
                                     {
-                                        // A single SubContratacion element is opened, and every
-                                        // entry's attributes are written onto that one element.
-                                        xmlMemoryWriter.WriteStartElement(ToolsCFD.NominaSubContratacion);
+                                        // Each entry becomes its own SubContratacion element.
                                         foreach (Nomina12.SubContratacionEntity subContraOrden in nominaEntity.Receptor.SubContrataciones)
                                         {
+                                            xmlMemoryWriter.WriteStartElement(ToolsCFD.NominaSubContratacion);
                                             xmlMemoryWriter.WriteStartAttribute(ToolsCFD.NominaRfcLabora);
                                             xmlMemoryWriter.WriteString(subContraOrden.RfcLabora.Trim());
                                             xmlMemoryWriter.WriteEndAttribute();
@@ -1401,8 +1400,8 @@ namespace CFDLib
                                             // CantidadDecimales.
                                             xmlMemoryWriter.WriteString(subContraOrden.PorcentajeTiempo.ToString(importesFormat).Replace(ToolsCFD.DOT, string.Empty));
                                             xmlMemoryWriter.WriteEndAttribute();
+                                            xmlMemoryWriter.WriteEndElement();
                                         }
-                                        xmlMemoryWriter.WriteEndElement();
                                     }
                                     xmlMemoryWriter.WriteEndElement();
                                 }
@@ -1752,8 +1751,8 @@ namespace CFDLib
                                     }
                                     xmlMemoryWriter.WriteEndElement();
                                 }
-                                xmlMemoryWriter.WriteEndElement();
                             }
+                            xmlMemoryWriter.WriteEndElement();
                             if (notarios.DatosOeracion != null)
                             {
                                 xmlMemoryWriter.WriteStartElement(ToolsCFD.NotariosDatosOperacion);
