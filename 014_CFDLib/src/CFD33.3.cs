@@ -27,33 +27,36 @@ namespace CFDLib
 				bool flag;
 				if (comprobante != null)
 				{
-					// The string checks compare only against string.Empty, so a null field is not
+					// The string checks treat a null field the same as an empty one, so both are
 					// reported as missing by these comparisons.
-					flag = (comprobante.Version == string.Empty);
+					flag = string.IsNullOrEmpty(comprobante.Version);
 					if (flag)
 					{
 						list.Add(h.a(1650515244));
 					}
 					DateTime fecha = comprobante.Fecha;
-					// A DateTime value always formats to some text, so this check cannot add an
-					// entry for an unset date; it would need the format to produce nothing.
+					// A DateTime value always formats to some text, so an unset date is also
+					// detected by its default day; GeneraFacturaEx has already given a midnight
+					// date the current time.
 					string fechaTexto = fecha.ToString(h.a(1650513384));
-					flag = (fechaTexto == string.Empty);
+					flag = (fechaTexto == string.Empty || fecha.Date == default(DateTime));
 					if (flag)
 					{
 						list.Add(h.a(1650515226));
 					}
+					// Sello is still null here, before the seal is made, so only an empty one is
+					// reported.
 					flag = (comprobante.Sello == string.Empty);
 					if (flag)
 					{
 						list.Add(h.a(1650522018));
 					}
-					flag = (comprobante.NoCertificado == string.Empty);
+					flag = string.IsNullOrEmpty(comprobante.NoCertificado);
 					if (flag)
 					{
 						list.Add(h.a(1650515275));
 					}
-					flag = (comprobante.Certificado == string.Empty);
+					flag = string.IsNullOrEmpty(comprobante.Certificado);
 					if (flag)
 					{
 						list.Add(h.a(1650491459));
@@ -64,17 +67,17 @@ namespace CFDLib
 					{
 						list.Add(h.a(1650492317));
 					}
-					flag = (comprobante.Moneda == string.Empty);
+					flag = string.IsNullOrEmpty(comprobante.Moneda);
 					if (flag)
 					{
 						list.Add(h.a(1650512234));
 					}
-					flag = (comprobante.TipoDeComprobante == string.Empty);
+					flag = string.IsNullOrEmpty(comprobante.TipoDeComprobante);
 					if (flag)
 					{
 						list.Add(h.a(1650492401));
 					}
-					flag = (comprobante.LugarExpedicion == string.Empty);
+					flag = string.IsNullOrEmpty(comprobante.LugarExpedicion);
 					if (flag)
 					{
 						list.Add(h.a(1650512132));
@@ -85,7 +88,7 @@ namespace CFDLib
 					bool flag2 = comprobante.CfdiRelacionados != null && comprobante.CfdiRelacionados.CfdiRelacionado != null;
 					if (flag2)
 					{
-						flag = (comprobante.CfdiRelacionados.TipoRelacion == string.Empty);
+						flag = string.IsNullOrEmpty(comprobante.CfdiRelacionados.TipoRelacion);
 						if (flag)
 						{
 							list.Add(h.a(1650494720));
@@ -102,12 +105,12 @@ namespace CFDLib
 					flag = (comprobante.Emisor != null);
 					if (flag)
 					{
-						flag = (comprobante.Emisor.Rfc == string.Empty);
+						flag = string.IsNullOrEmpty(comprobante.Emisor.Rfc);
 						if (flag)
 						{
 							list.Add(h.a(1650494651));
 						}
-						flag = (comprobante.Emisor.RegimenFiscal == string.Empty);
+						flag = string.IsNullOrEmpty(comprobante.Emisor.RegimenFiscal);
 						if (flag)
 						{
 
@@ -122,12 +125,12 @@ namespace CFDLib
 					flag = (comprobante.Receptor != null);
 					if (flag)
 					{
-						flag = (comprobante.Receptor.Rfc == string.Empty);
+						flag = string.IsNullOrEmpty(comprobante.Receptor.Rfc);
 						if (flag)
 						{
 							list.Add(h.a(1650494636));
 						}
-						flag = (comprobante.Receptor.UsoCFDI == string.Empty);
+						flag = string.IsNullOrEmpty(comprobante.Receptor.UsoCFDI);
 						if (flag)
 						{
 							list.Add(h.a(1650494623));
@@ -147,7 +150,7 @@ namespace CFDLib
 						{
 							foreach (Concepto concepto in comprobante.Conceptos.Concepto)
 							{
-								flag = (concepto.ClaveProdServ == string.Empty);
+								flag = string.IsNullOrEmpty(concepto.ClaveProdServ);
 								if (flag)
 								{
 									list.Add(h.a(1650494598));
@@ -157,12 +160,12 @@ namespace CFDLib
 								{
 									list.Add(h.a(1650494691));
 								}
-								flag = (concepto.ClaveUnidad == string.Empty);
+								flag = string.IsNullOrEmpty(concepto.ClaveUnidad);
 								if (flag)
 								{
 									list.Add(h.a(1650494667));
 								}
-								flag = (concepto.Descripcion == string.Empty);
+								flag = string.IsNullOrEmpty(concepto.Descripcion);
 								if (flag)
 								{
 									list.Add(h.a(1650494518));
@@ -208,12 +211,12 @@ namespace CFDLib
 												{
 													list.Add(h.a(1650494557));
 												}
-												flag = (traslado.Impuesto == string.Empty);
+												flag = string.IsNullOrEmpty(traslado.Impuesto);
 												if (flag)
 												{
 													list.Add(h.a(1650494529));
 												}
-												flag = (traslado.TipoFactor == string.Empty);
+												flag = string.IsNullOrEmpty(traslado.TipoFactor);
 												if (flag)
 												{
 													list.Add(h.a(1650495401));
@@ -237,12 +240,12 @@ namespace CFDLib
 												{
 													list.Add(h.a(1650495379));
 												}
-												flag = (retencion.Impuesto == string.Empty);
+												flag = string.IsNullOrEmpty(retencion.Impuesto);
 												if (flag)
 												{
 													list.Add(h.a(1650495480));
 												}
-												flag = (retencion.TipoFactor == string.Empty);
+												flag = string.IsNullOrEmpty(retencion.TipoFactor);
 												if (flag)
 												{
 													list.Add(h.a(1650495457));
@@ -266,7 +269,7 @@ namespace CFDLib
 								{
 									foreach (InformacionAduanera informacionAduanera in concepto.InformacionAduanera)
 									{
-										flag = (informacionAduanera.NumeroPedimento == string.Empty);
+										flag = string.IsNullOrEmpty(informacionAduanera.NumeroPedimento);
 										if (flag)
 										{
 											list.Add(h.a(1650495263));
@@ -275,7 +278,7 @@ namespace CFDLib
 								}
 								// An account object with an empty number is reported; an absent
 								// account object is not required.
-								flag = (concepto.CuentaPredial != null && concepto.CuentaPredial.Numero == string.Empty);
+								flag = (concepto.CuentaPredial != null && string.IsNullOrEmpty(concepto.CuentaPredial.Numero));
 								if (flag)
 								{
 									list.Add(h.a(1650495337));
@@ -285,7 +288,7 @@ namespace CFDLib
 								{
 									foreach (Parte parte in concepto.Parte)
 									{
-										flag = (parte.ClaveProdServ == string.Empty);
+										flag = string.IsNullOrEmpty(parte.ClaveProdServ);
 										if (flag)
 										{
 											list.Add(h.a(1650495316));
@@ -297,7 +300,7 @@ namespace CFDLib
 										{
 											list.Add(h.a(1650495166));
 										}
-										flag = (parte.Descripcion == string.Empty);
+										flag = string.IsNullOrEmpty(parte.Descripcion);
 										if (flag)
 										{
 											list.Add(h.a(1650495139));
@@ -307,7 +310,7 @@ namespace CFDLib
 										{
 											foreach (InformacionAduanera informacionAduanera2 in parte.InformacionAduanera)
 											{
-												flag = (informacionAduanera2.NumeroPedimento == string.Empty);
+												flag = string.IsNullOrEmpty(informacionAduanera2.NumeroPedimento);
 												if (flag)
 												{
 													// Reuses the same message as the line-level customs
@@ -336,12 +339,12 @@ namespace CFDLib
 					{
 						// At invoice level only the tax code and amount of withholdings are
 						// checked; base, factor type and rate are not.
-						flag = (comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion.Count > 0);
+						flag = (comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null && comprobante.Impuestos.Retenciones.Retencion.Count > 0);
 						if (flag)
 						{
 							foreach (Retencion retencion2 in comprobante.Impuestos.Retenciones.Retencion)
 							{
-								flag = (retencion2.Impuesto == string.Empty);
+								flag = string.IsNullOrEmpty(retencion2.Impuesto);
 								if (flag)
 								{
 									list.Add(h.a(1650495480));
@@ -355,17 +358,17 @@ namespace CFDLib
 						}
 						// Transferred taxes at invoice level are checked for tax code and factor
 						// type only.
-						flag = (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado.Count > 0);
+						flag = (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0);
 						if (flag)
 						{
 							foreach (Traslado traslado2 in comprobante.Impuestos.Traslados.Traslado)
 							{
-								flag = (traslado2.Impuesto == string.Empty);
+								flag = string.IsNullOrEmpty(traslado2.Impuesto);
 								if (flag)
 								{
 									list.Add(h.a(1650494529));
 								}
-								flag = (traslado2.TipoFactor == string.Empty);
+								flag = string.IsNullOrEmpty(traslado2.TipoFactor);
 								if (flag)
 								{
 									list.Add(h.a(1650495401));
