@@ -512,7 +512,7 @@ namespace CFDLib
 				bool flag61 = string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && comprobante.Impuestos != null && ((comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null && comprobante.Impuestos.Retenciones.Retencion.Count > 0) || (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0));
 				if (flag61)
 				{
-					bool flag62 = comprobante.Impuestos.Retenciones != null;
+					bool flag62 = comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null;
 					if (flag62)
 					{
 						foreach (CFDLib.Entities.Cfd33.Retencion retencion3 in comprobante.Impuestos.Retenciones.Retencion)
@@ -530,7 +530,7 @@ namespace CFDLib
 						num = comprobante.Impuestos.TotalImpuestosRetenidos;
 						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
-					bool flag63 = comprobante.Impuestos.Traslados != null;
+					bool flag63 = comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null;
 					if (flag63)
 					{
 						foreach (CFDLib.Entities.Cfd33.Traslado traslado3 in comprobante.Impuestos.Traslados.Traslado)
@@ -553,7 +553,7 @@ namespace CFDLib
 					// The transfer total is written whenever the transfer list is non-empty, even
 					// if the total is zero. This differs from the retention total, which needs a
 					// positive value.
-					bool flag65 = comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado.Count > 0;
+					bool flag65 = comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0;
 					if (flag65)
 					{
 						num = comprobante.Impuestos.TotalImpuestosTraslados;
