@@ -228,8 +228,9 @@ namespace CFDLib
 				// Extra schema locations are inserted at the start of every xsi:schemaLocation
 				// value before the XML is sent. Each provider method does the same insertion.
 				cfd.CFDXML = cfd.CFDXML.Replace("xsi:schemaLocation=\"", "xsi:schemaLocation=\"http://schemas.edicomgroup.com/cfdi http://cfd.edicomgroup.com/cfdi_v32.xsd http://www.sat.gob.mx/cfd/3 ").Trim();
-				// When compression fails, no request is made and CFDXML stays unsigned. The stamp
-				// is still read from that XML below.
+				// CompressCFDI throws when compression fails, so no request is made.
+				try
+				{
 				if (this.CompressCFDI(rutaTemporalXml, cfd.CFDXML.Trim(), rutaXml))
 				{
 					byte[] contenido = this.GetFileAsByteArray(rutaXml);
@@ -242,9 +243,9 @@ namespace CFDLib
 							if (Configuration.IsProxy)
 							{
 								NetworkCredential networkCredential = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-								// Convert.ToInt16 throws if ProxyPort is outside -32768..32767, so
-								// ports above 32767 cannot be configured this way.
-								WebProxy webProxy = new WebProxy(Configuration.ProxyServer, (int)Convert.ToInt16(Configuration.ProxyPort));
+								// ProxyPort is converted to a 32-bit integer, so any valid port can be
+								// configured.
+								WebProxy webProxy = new WebProxy(Configuration.ProxyServer, (int)Convert.ToInt32(Configuration.ProxyPort));
 								webProxy.Credentials = networkCredential;
 								servicio.Proxy = webProxy;
 							}
@@ -255,7 +256,7 @@ namespace CFDLib
 							if (Configuration.IsProxy)
 							{
 								NetworkCredential credencialPrueba = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-								WebProxy proxyPrueba = new WebProxy(Configuration.ProxyServer, (int)Convert.ToInt16(Configuration.ProxyPort));
+								WebProxy proxyPrueba = new WebProxy(Configuration.ProxyServer, (int)Convert.ToInt32(Configuration.ProxyPort));
 								proxyPrueba.Credentials = credencialPrueba;
 								servicio.Proxy = proxyPrueba;
 							}
@@ -274,8 +275,11 @@ namespace CFDLib
 					}
 				}
 				cfd.TimbreFiscalDigital = facturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
+				}
+				finally
+				{
 				// Cleanup failures are only written to the console and never stop the stamped
-				// result from being returned.
+				// result from being returned; the files are deleted also when a step above failed.
 				try
 				{
 					if (File.Exists(rutaXml))
@@ -298,6 +302,7 @@ namespace CFDLib
 				catch (Exception ex)
 				{
 					Console.WriteLine(ex.Message);
+				}
 				}
 				// Registration happens only after a successful production stamp, and only when
 				// SendToMinetra is set. The provider name is passed as a label.
@@ -445,10 +450,10 @@ namespace CFDLib
 				}
 				cfd.CFDXML = cfd.CFDXML.Replace("xsi:schemaLocation=\"", "xsi:schemaLocation=\"http://schemas.edicomgroup.com/cfdi http://cfd.edicomgroup.com/cfdi_v32.xsd http://www.sat.gob.mx/cfd/3 ").Trim();
 				// Event-log entries are written before and after the call, so a stamping attempt
-				// can be traced by folio. Folio.ToString() throws if Folio is null.
+				// can be traced by folio. A missing folio is logged as empty.
 				object[] args = new object[]
 				{
-					Comprobante.Folio.ToString(),
+					Comprobante.Folio,
 					DateTime.Now.ToString("dd/MM/yyyy"),
 					DateTime.Now.ToString("hh:mm"),
 					"CERTIFICADOR eCODEX"
@@ -494,7 +499,7 @@ namespace CFDLib
 				}
 				object[] argumentosTimbrado = new object[]
 				{
-					Comprobante.Folio.ToString(),
+					Comprobante.Folio,
 					DateTime.Now.ToString("dd/MM/yyyy"),
 					DateTime.Now.ToString("hh:mm"),
 					"CERTIFICADOR eCODEX"
@@ -542,9 +547,9 @@ namespace CFDLib
 					try
 					{
 						CFDLib.CFDISolucionFactibleTest.CFDICertificacion certificacionPrueba = timbrado.timbrar("cristalab", "cristalab17", xml, false, true);
-						// The checks stop at a null array or a null first entry. An empty array
-						// would throw IndexOutOfRangeException here.
-						if (certificacionPrueba.resultados != null && certificacionPrueba.resultados[0] != null)
+						// The checks stop at a null, empty or null-first array, which takes the
+						// error branch.
+						if (certificacionPrueba.resultados != null && certificacionPrueba.resultados.Length > 0 && certificacionPrueba.resultados[0] != null)
 						{
 							byte[] cfdiTimbrado = certificacionPrueba.resultados[0].cfdiTimbrado;
 							if (cfdiTimbrado != null)
@@ -573,7 +578,7 @@ namespace CFDLib
 					try
 					{
 						CFDLib.CFDISolucionFactible.CFDICertificacion certificacion = timbradoProductivo.timbrar(Configuration.UsuarioPAC, Configuration.PasswordPAC, xml, false, true);
-						if (certificacion.resultados != null && certificacion.resultados[0] != null)
+						if (certificacion.resultados != null && certificacion.resultados.Length > 0 && certificacion.resultados[0] != null)
 						{
 							byte[] cfdiTimbrado = certificacion.resultados[0].cfdiTimbrado;
 							if (cfdiTimbrado != null)
