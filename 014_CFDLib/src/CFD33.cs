@@ -53,7 +53,8 @@ namespace CFDLib
 			bool flag2 = Comprobante.Fecha.Hour == 0 && Comprobante.Fecha.Minute == 0 && Comprobante.Fecha.Second == 0;
 			if (flag2)
 			{
-				Comprobante.Fecha = new DateTime(Comprobante.Fecha.Year, Comprobante.Fecha.Month, Comprobante.Fecha.Day, DateTime.Now.Hour, DateTime.Now.Minute, DateTime.Now.Second);
+				DateTime now = DateTime.Now;
+				Comprobante.Fecha = new DateTime(Comprobante.Fecha.Year, Comprobante.Fecha.Month, Comprobante.Fecha.Day, now.Hour, now.Minute, now.Second);
 			}
 			cfdEntity.Version = Comprobante.Version;
 			cfdEntity.NoCertificado = Comprobante.NoCertificado;
