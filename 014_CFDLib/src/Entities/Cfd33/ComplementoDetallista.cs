@@ -93,9 +93,8 @@ namespace CFDLib.Entities.Cfd33
         {
             this._documentStructureVersion = string.Empty;
             this._referenceIdentification = string.Empty;
-            // The field is assigned directly, bypassing the setter, so FechaFormatted stays null
-            // until referenceDate is set at least once.
-            this._referenceDate = DateTime.Now;
+            // Assigned through the setter, so FechaFormatted is built from the start.
+            this.referenceDate = DateTime.Now;
             this._glnBuyer = string.Empty;
             this._glnOfSeller = string.Empty;
             this._alternatePartyIdentification = string.Empty;
