@@ -38,10 +38,10 @@ namespace CFDLib.Entities
             {
                 this.referenceDate_Value = value;
                 // The formatted text is rebuilt only here, so it follows referenceDate only when
-                // the date goes through this setter. The format yields eight date digits, a space
-                // and the time, such as yyyyMMdd HH:mm:ss. The space is then replaced by 'T'. The
+                // the date goes through this setter. The format yields the dashed date, a space
+                // and the time, such as yyyy-MM-dd HH:mm:ss. The space is then replaced by 'T'. The
                 // ':' in a custom format is the culture's time separator.
-                this.Fecha_content = this.referenceDate_Value.ToString("yyyyMMdd HH:mm:ss")
+                this.Fecha_content = this.referenceDate_Value.ToString("yyyy-MM-dd HH:mm:ss")
                     .Replace(' ', 'T')
                     .Replace('/', '-');
 
@@ -49,8 +49,8 @@ namespace CFDLib.Entities
         }
 
         /// <summary>
-        /// This returns null until referenceDate has been assigned at least once. The constructor
-        /// sets the date field directly and does not fill Fecha_content.
+        /// The constructor assigns referenceDate through its setter, so this always holds the
+        /// text of referenceDate.
         /// </summary>
         public string FechaFormatted
         {
@@ -94,14 +94,14 @@ namespace CFDLib.Entities
         }
 
         /// <summary>
-        /// Strings start empty and amounts start at zero, so no value reads back as null except
-        /// FechaFormatted. The date defaults to the local current time.
+        /// Strings start empty and amounts start at zero, so no value reads back as null. The
+        /// date defaults to the local current time.
         /// </summary>
         public ComplementoDetallistaEntity()
         {
             this.documentStructureVersion_Value = string.Empty;
             this.referenceIdentification_Value = string.Empty;
-            this.referenceDate_Value = DateTime.Now;
+            this.referenceDate = DateTime.Now;
             this.glnBuyer_Value = string.Empty;
             this.glnOfSeller_Value = string.Empty;
             this.alternatePartyIdentification_Value = string.Empty;
