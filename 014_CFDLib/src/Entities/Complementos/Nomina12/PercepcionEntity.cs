@@ -24,13 +24,13 @@ namespace CFDLib.Entities.Complementos.Nomina12 {
     public decimal ImporteExento { get; set; }
 
     /// <summary>
-    /// Order restarts at 0 here, duplicating the Order values of TipoPercepcion and Clave, so
-    /// relative member order is not fully determined by these numbers.
+    /// Order continues after ImporteExento, so these members follow the leading members
+    /// in the sequence.
     /// </summary>
-    [MessageBodyMember(Name = "AccionesOTitulos", Order = 0)] // 0..1
+    [MessageBodyMember(Name = "AccionesOTitulos", Order = 5)] // 0..1
     public AccionesOTitulosEntity AccionesOTitulos { get; set; }
 
-    [MessageBodyMember(Name = "HorasExtra", Order = 1)] // 0..n
+    [MessageBodyMember(Name = "HorasExtra", Order = 6)] // 0..n
     public List<HorasExtraEntity> HorasExtra { get; set; }
   }
 }
