@@ -76,17 +76,18 @@ namespace lib_rest2 {
 				request.ContentType = "text/xml";
 				request.Timeout = 90000;
 				request.ContentLength = data.Length;
-				// A proxy is used only when config is set; ProxyPort must fit Int16 or Convert
-				// throws and the call reports an error.
+				// A proxy is used only when config is set; ProxyPort must be a valid number or
+				// Convert throws and the call reports an error.
 				if (config != null) {
 					NetworkCredential myNetworkCredential = new NetworkCredential(config.ProxyUser, config.ProxyPassword);
-					WebProxy myWebProxy = new WebProxy(config.ProxyServer, Convert.ToInt16(config.ProxyPort));
+					WebProxy myWebProxy = new WebProxy(config.ProxyServer, Convert.ToInt32(config.ProxyPort));
 					myWebProxy.Credentials = myNetworkCredential;
 					request.Proxy = myWebProxy;
 				}
-				Stream strm_request = request.GetRequestStream();
-				strm_request.Write(data, 0, data.Length);
-				strm_request.Close();
+				using (Stream strm_request = request.GetRequestStream()) {
+					strm_request.Write(data, 0, data.Length);
+					strm_request.Close();
+				}
 				response = (HttpWebResponse)request.GetResponse();
 				cadena=response.GetResponseHeader("cadenaOriginal");
 				ret = response.GetResponseHeader("Incidencias");
@@ -94,9 +95,10 @@ namespace lib_rest2 {
 				// header gives saldo 0.
 				saldo = char_to_num(ret);
 				var code = response.StatusCode;
-				StreamReader strm_response = new StreamReader(response.GetResponseStream());
-				xml_tim = strm_response.ReadToEnd();
-				strm_response.Close();
+				using (StreamReader strm_response = new StreamReader(response.GetResponseStream())) {
+					xml_tim = strm_response.ReadToEnd();
+					strm_response.Close();
+				}
 				// An empty body is checked first so the xml_tim[0] indexing below cannot go out of
 				// range.
 				if (xml_tim == string.Empty) { return "no respone"; }
@@ -122,7 +124,15 @@ namespace lib_rest2 {
 				}
 			} catch (Exception e) {
 				Console.WriteLine("An error occurred while querying the URL: " + "https://" + host + "/ws/v6?rfc=" + rfc + "&pwd=***" + ". Exception: " + e.ToString());
-				return "An error occurred while querying the URL: " + url_full + ". sent xml: " + xml1 + " Exception: " + e.ToString();
+				WebException we = e as WebException;
+				if (we != null && we.Response != null) {
+					we.Response.Close();
+				}
+				return "An error occurred while querying the URL: " + "https://" + host + "/ws/v6?rfc=" + rfc + "&pwd=***" + ". Exception: " + e.ToString();
+			} finally {
+				if (response != null) {
+					response.Close();
+				}
 			}
 			return string.Empty;
 		}
@@ -172,15 +182,23 @@ namespace lib_rest2 {
 					return ret;
 				}
 			} catch (Exception e) {
-				Console.WriteLine("An error occurred while querying the URL: ", "URL: " + "https://cancelacfdi.syretia.example/ws/v6/cancel?rfc=***&pwd=***" + ". Exception: " + e.ToString());
+				Console.WriteLine("An error occurred while querying the URL: " + "URL: " + "https://cancelacfdi.syretia.example/ws/v6/cancel?rfc=***&pwd=***" + ". Exception: " + e.ToString());
+				WebException we = e as WebException;
+				if (we != null && we.Response != null) {
+					using (WebResponse err_resp = we.Response)
+					using (StreamReader err_reader = new StreamReader(err_resp.GetResponseStream())) {
+						string body = err_reader.ReadToEnd();
+						if (body != string.Empty) { return body; }
+					}
+				}
 				return "An error occurred while querying the URL.";
 			}
 			return string.Empty;
 		}
 
 		/// <summary>
-		/// JSON cancellation built by concatenation, with no escaping: a quote or backslash in any
-		/// argument produces invalid JSON. Returns the raw response body or an error message.
+		/// JSON cancellation built by concatenation; only the passwords are escaped, so a quote or
+		/// backslash in rfc or uuid produces invalid JSON. Returns the raw response body or an error message.
 		/// </summary>
 		public static string cancela_uuid(string rfc, string pwd, string uuid, string pve, byte[] key, byte[] cert) {
 			string strm = string.Empty;
@@ -189,7 +207,7 @@ namespace lib_rest2 {
 			string url = "https://" + host + "/ws/v6cancelar";
 			string s_key = Convert.ToBase64String(key);
 			string s_cert = Convert.ToBase64String(cert);
-			string p1 = "{\"rfc\":\"" + rfc + "\",\"uuid\":\"" + uuid + "\",\"pwd\":\"" + pwd + "\",\"pwd_key\":\"" + pve + "\",\"key\":\"" + s_key + "\",\"cer\":\"" + s_cert + "\"}";
+			string p1 = "{\"rfc\":\"" + rfc + "\",\"uuid\":\"" + uuid + "\",\"pwd\":\"" + HttpUtility.JavaScriptStringEncode(pwd) + "\",\"pwd_key\":\"" + HttpUtility.JavaScriptStringEncode(pve) + "\",\"key\":\"" + s_key + "\",\"cer\":\"" + s_cert + "\"}";
 
 			try {
 				bytes = Encoding.UTF8.GetBytes(p1);
@@ -209,7 +227,7 @@ namespace lib_rest2 {
 				if (strm == string.Empty) { return "no response"; }
 				resp = strm;
 			} catch (Exception e) {
-				Console.WriteLine("An error occurred while querying the URL.", "URL: " + url + ". Exception: " + e.ToString());
+				Console.WriteLine("An error occurred while querying the URL. " + "URL: " + url + ". Exception: " + e.ToString());
 				resp = "An error occurred while querying the URL.";
 			}
 			return resp;
@@ -235,9 +253,10 @@ namespace lib_rest2 {
 				+ ",\"KEY\":\"{4}\""
 				+ ",\"CERT\":\"{5}\""
 				+ ",\"User\":\"{6}\""
+				+ "{7}"
 				+ "}}"
-				, rfc, uuid, password, key_password, s_pvt, s_pub, user)
-				+ (ack ? ",\"ACK\":\"1\"" : "");
+				, rfc, uuid, password, key_password, s_pvt, s_pub, user,
+				(ack ? ",\"ACK\":\"1\"" : ""));
 			// Exceptions from do_post are not caught here and reach the caller.
 			return do_post(json, url);
 		}
@@ -288,7 +307,7 @@ namespace lib_rest2 {
 		/// <summary>
 		/// Returns xml1 unchanged if it is already stamped, and an empty string when no insertion
 		/// point exists. Example: with no Complemento, the stamp is wrapped in one and placed just
-		/// before &lt;cfdi:Conceptos.
+		/// before &lt;cfdi:Addenda, or before the closing Comprobante tag when there is no Addenda.
 		/// </summary>
 		public static string add_timbre(string xml1, string tim_xml) {
 			string answer;
@@ -304,7 +323,10 @@ namespace lib_rest2 {
 					return xml1.Substring(0, i) + "\n" + tim_xml + "\n" + xml1.Substring(i);
 				}
 				string str = "<cfdi:Complemento>" + tim_xml + "</cfdi:Complemento>";
-				j = xml1.IndexOf("<cfdi:Conceptos");
+				j = xml1.IndexOf("<cfdi:Addenda");
+				if (j < 0) {
+					j = xml1.IndexOf("</cfdi:Comprobante>");
+				}
 				if (j < 0) {
 					return string.Empty;
 				}
