@@ -30,8 +30,8 @@ namespace lib_wsV5 {
 			}
 			HttpWebResponse response = null;
 			string url = wsV5.host + "/WSV5SyreTia.asmx/CancelarUUID";
-			string postData = "{\"sUsuario\":\"" + usr + "\",\"sPassword\":\"" + pwd + "\"" + ",\"sRfc\":\"" + rfc + "\"," +
-						"\"sUUID\":\"" + uuid + "\",\"iTipoActualizacion\":\"" + tipo + "\"}";
+			string postData = "{\"sUsuario\":\"" + jsonEsc(usr) + "\",\"sPassword\":\"" + jsonEsc(pwd) + "\"" + ",\"sRfc\":\"" + jsonEsc(rfc) + "\"," +
+						"\"sUUID\":\"" + jsonEsc(uuid) + "\",\"iTipoActualizacion\":\"" + jsonEsc(tipo) + "\"}";
 			try {
 				byte[] data = Encoding.UTF8.GetBytes(postData);
 				HttpWebRequest request = (HttpWebRequest)WebRequest.Create(url);
@@ -74,6 +74,17 @@ namespace lib_wsV5 {
 				desc_err = "no se pudo contactar direccion: " + url + ". error: " + e.Message;
 				return false;
 			}
+		}
+
+		private static string jsonEsc(string s) {
+			if (s == null) return string.Empty;
+			StringBuilder sb = new StringBuilder();
+			foreach (char c in s) {
+				if (c == '\\' || c == '"') sb.Append('\\').Append(c);
+				else if (c < ' ') sb.Append("\\u").Append(((int)c).ToString("x4"));
+				else sb.Append(c);
+			}
+			return sb.ToString();
 		}
 	}
 }
