@@ -80,11 +80,14 @@ namespace ConnectorSATCore.BusinessLayer
                         {
                             // Only the binding name is taken from the config; the security
                             // settings are always those set in SetBinding.
-                            WSHttpBinding_ = SetBinding(GetAttributeValue(node, "bindingConfiguration"));
+                            WSHttpBinding binding = SetBinding(GetAttributeValue(node, "bindingConfiguration"));
                             // A missing or blank address gives "", which makes the Uri constructor
                             // throw; the empty catch then swallows it and the search continues
                             // with the next element.
-                            EndpointAddress_ = SetEndpoint(GetAttributeValue(node, "address"));
+                            EndpointAddress endpoint = SetEndpoint(GetAttributeValue(node, "address"));
+
+                            WSHttpBinding_ = binding;
+                            EndpointAddress_ = endpoint;
 
                             return;
                         }
@@ -116,10 +119,9 @@ namespace ConnectorSATCore.BusinessLayer
         private WSHttpBinding SetBinding(string binding_name)
         {
             //Security to XML
-            var result = new WSHttpBinding()
-            {
-                Name = binding_name
-            };
+            var result = new WSHttpBinding();
+
+            if (!string.IsNullOrEmpty(binding_name)) result.Name = binding_name;
 
             // HTTPS carries the message while the message itself carries a user-name credential,
             // with no client credential at the transport level.
