@@ -345,7 +345,8 @@ namespace ConnectorSATCore.BusinessLayer
                             // Parsed outside the inner try, so a request string that is not XML
                             // makes this throw out of finally.
                             soap_response_info.RequestXml = XDocument.Parse(RequestString.ToString());
-                            soap_response_info.ResponseString = ResponseReader.ReadToEnd();
+                            string RawResponseString = ResponseReader.ReadToEnd();
+                            soap_response_info.ResponseString = RawResponseString;
 
                             try
                             {
@@ -356,8 +357,8 @@ namespace ConnectorSATCore.BusinessLayer
 
                                 soap_response_info.ResponseString = string.Empty;
 
-                                // As above, the declaration is only kept when its text is blank.
-                                if (soap_response_info.ResponseXml.Declaration != null && string.IsNullOrWhiteSpace(soap_response_info.ResponseXml.Declaration.ToString()))
+                                // Unlike the request above, a non-blank declaration is kept on its own line.
+                                if (soap_response_info.ResponseXml.Declaration != null && !string.IsNullOrWhiteSpace(soap_response_info.ResponseXml.Declaration.ToString()))
                                 {
                                     soap_response_info.ResponseString = string.Format("{0}\n", soap_response_info.ResponseXml.Declaration.ToString());
                                 }
@@ -366,10 +367,10 @@ namespace ConnectorSATCore.BusinessLayer
                             }
                             catch (Exception)
                             {
-                                // A reply that is not XML leaves both the text and the XML null,
-                                // so the raw body is discarded.
+                                // A reply that is not XML leaves the XML null and keeps the raw
+                                // body as the text.
                                 soap_response_info.ResponseXml = null;
-                                soap_response_info.ResponseString = null;
+                                soap_response_info.ResponseString = RawResponseString;
                             }
                         }
 
@@ -579,46 +580,46 @@ namespace ConnectorSATCore.BusinessLayer
                 try
                 {
                     StringBuilder SoapRequestTemplate = new StringBuilder();
-                    // Attribute values in the template are written without quotes.
-                    SoapRequestTemplate.AppendLine("<?xml version=1.0 encoding=utf-8?>");
+                    // Attribute values in the template are written in double quotes.
+                    SoapRequestTemplate.AppendLine("<?xml version=\"1.0\" encoding=\"utf-8\"?>");
 
                     // Placeholders NAME_SPACE, HEADER_NAME, HEADER_CONTENT, METHOD_NAME and
                     // BODY_CONTENT are filled in by GetRequestXml.
                     switch (SoapVersion)
                     {
                         case eSoapVersion.Soap11:
-                            SoapRequestTemplate.AppendLine("<soap:Envelope xmlns:xsi=http://www.w3.org/2001/XMLSchema-instance xmlns:xsd=http://www.w3.org/2001/XMLSchema xmlns:soap=http://schemas.xmlsoap.org/soap/envelope/>");
+                            SoapRequestTemplate.AppendLine("<soap:Envelope xmlns:xsi=\"http://www.w3.org/2001/XMLSchema-instance\" xmlns:xsd=\"http://www.w3.org/2001/XMLSchema\" xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\">");
 
                             if (UseHeader)
                             {
                                 SoapRequestTemplate.AppendLine("    <soap:Header>");
-                                SoapRequestTemplate.AppendLine("        <HEADER_NAME xmlns=NAME_SPACE>");
+                                SoapRequestTemplate.AppendLine("        <HEADER_NAME xmlns=\"NAME_SPACE\">");
                                 SoapRequestTemplate.AppendLine("            HEADER_CONTENT");
                                 SoapRequestTemplate.AppendLine("        </HEADER_NAME>");
                                 SoapRequestTemplate.AppendLine("    </soap:Header>");
                             }
 
                             SoapRequestTemplate.AppendLine("    <soap:Body>");
-                            SoapRequestTemplate.AppendLine("        <METHOD_NAME xmlns=NAME_SPACE>");
+                            SoapRequestTemplate.AppendLine("        <METHOD_NAME xmlns=\"NAME_SPACE\">");
                             SoapRequestTemplate.AppendLine("            BODY_CONTENT");
                             SoapRequestTemplate.AppendLine("        </METHOD_NAME>");
                             SoapRequestTemplate.AppendLine("    </soap:Body>");
                             SoapRequestTemplate.AppendLine("</soap:Envelope>");
                             break;
                         case eSoapVersion.Soap12:
-                            SoapRequestTemplate.AppendLine("<soap12:Envelope xmlns:xsi=http://www.w3.org/2001/XMLSchema-instance xmlns:xsd=http://www.w3.org/2001/XMLSchema xmlns:soap12=http://www.w3.org/2003/05/soap-envelope>");
+                            SoapRequestTemplate.AppendLine("<soap12:Envelope xmlns:xsi=\"http://www.w3.org/2001/XMLSchema-instance\" xmlns:xsd=\"http://www.w3.org/2001/XMLSchema\" xmlns:soap12=\"http://www.w3.org/2003/05/soap-envelope\">");
 
                             if (UseHeader)
                             {
                                 SoapRequestTemplate.AppendLine("    <soap12:Header>");
-                                SoapRequestTemplate.AppendLine("        <HEADER_NAME xmlns=NAME_SPACE>");
+                                SoapRequestTemplate.AppendLine("        <HEADER_NAME xmlns=\"NAME_SPACE\">");
                                 SoapRequestTemplate.AppendLine("            HEADER_CONTENT");
                                 SoapRequestTemplate.AppendLine("        </HEADER_NAME>");
                                 SoapRequestTemplate.AppendLine("    </soap12:Header>");
                             }
 
                             SoapRequestTemplate.AppendLine("    <soap12:Body>");
-                            SoapRequestTemplate.AppendLine("        <METHOD_NAME xmlns=NAME_SPACE>");
+                            SoapRequestTemplate.AppendLine("        <METHOD_NAME xmlns=\"NAME_SPACE\">");
                             SoapRequestTemplate.AppendLine("            BODY_CONTENT");
                             SoapRequestTemplate.AppendLine("        </METHOD_NAME>");
                             SoapRequestTemplate.AppendLine("    </soap12:Body>");
