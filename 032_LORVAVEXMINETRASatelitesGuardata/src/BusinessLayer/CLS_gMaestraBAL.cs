@@ -129,8 +129,8 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 
         /// <summary>
         /// Installs SP_ComprobantesConPagosSAT from embedded resources, but only when it does not
-        /// already exist. The method always returns null, and any error during creation is silently
-        /// ignored.
+        /// already exist. The method always returns null, and any error during creation is rethrown
+        /// with the method name prefixed.
         /// </summary>
         public object ValidExistProcedures()
         {
@@ -161,7 +161,7 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
             }
             catch (System.Exception ex)
             {
-
+                throw new System.Exception(string.Format("ValidExistProcedures: {0}", ex.Message), ex);
             }
             return functionReturnValue;
         }
