@@ -94,9 +94,9 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                     filtroAdicional = string.Format(" AND (({0}) or ({1}))", filtroAdicionalQueryP, filtroAdicionalQuery);
 
                     // Despite its name, this holds the day filter. DATEDIFF(DAY, ...) = 0 matches
-                    // any time on that calendar day. The date is sent as MM-dd-yyyy, so 5 March
-                    // 2024 becomes '03-05-2024'.
-                    filtroAdicionalTipoComprobante = string.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("MM-dd-yyyy"));
+                    // any time on that calendar day. The date is sent as yyyyMMdd, so 5 March
+                    // 2024 becomes '20240305'.
+                    filtroAdicionalTipoComprobante = string.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture));
 
                     // An RFC filter applies only when exactly one of the two RFCs is given. If
                     // both or neither are given, no RFC restriction is added. The value is
@@ -133,7 +133,7 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                     sbsQuery.AppendLine(string.Format("FROM {0} Maestra ", HeaderTableName));
 
                     sbsQuery.AppendLine(string.Format("LEFT JOIN Aud_ImpuestosRetenciones IR ON IR.IdComprobante = Maestra.NUM_DOC "));
-                    sbsQuery.AppendLine(string.Format("LEFT JOIN Aud_ImpuestosTraslados IT ON IT.IdComprobante = Maestra.NUM_DOC "));
+                    sbsQuery.AppendLine(string.Format("LEFT JOIN (SELECT DISTINCT IdComprobante FROM Aud_ImpuestosTraslados) IT ON IT.IdComprobante = Maestra.NUM_DOC "));
 
                     // Origen is wrapped in quotes and then re-split by QuoteSqlList, so "Clientes"
                     // and "'Clientes','Proveedores'" both produce a valid IN list. TipoComprobante
@@ -232,7 +232,7 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                     }
                     filtroAdicional = string.Format(" AND (({0}) or ({1}))", filtroAdicionalQueryP, filtroAdicionalQuery);
 
-                    filtroAdicionalTipoComprobante = string.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("MM-dd-yyyy"));
+                    filtroAdicionalTipoComprobante = string.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture));
 
                     if ((string.IsNullOrWhiteSpace(RFCReceptorC) && !string.IsNullOrWhiteSpace(RFCEmisorP)))
                         filtroAdicionalRFC = string.Format(" AND {0} = '{1}'", FieldName.RFCEmisor, EscapeSqlLiteral(RFCEmisorP.ToUpper()));
