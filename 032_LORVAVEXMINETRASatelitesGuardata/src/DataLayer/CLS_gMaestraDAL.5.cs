@@ -185,8 +185,9 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
         {
             try
             {
-                SqlConnection Conn = new SqlConnection(CONFIG.SystemConnectionString);
-                SqlCommand Com = new SqlCommand("Csp_Comprobantes_Sat_Paginado", Conn);
+                using (SqlConnection Conn = new SqlConnection(CONFIG.SystemConnectionString))
+                using (SqlCommand Com = new SqlCommand("Csp_Comprobantes_Sat_Paginado", Conn))
+                {
                 DataSet Ds = new DataSet();
 
 
@@ -207,14 +208,14 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                 Com.Parameters.AddWithValue("@fhaini", Fecha_inicial.ToString("MM-dd-yyyy"));
                  Com.Parameters.AddWithValue("@fhafin", fecha_final.ToString("MM-dd-yyyy"));
                 Com.Parameters.AddWithValue("@Origen", origen);
-                SqlDataAdapter Da = new SqlDataAdapter(Com);
-                Da.Fill(Ds);
-                // Close is skipped if Fill throws; the connection is then left to the pool's
-                // finalizer.
+                using (SqlDataAdapter Da = new SqlDataAdapter(Com))
+                    Da.Fill(Ds);
+                // If Fill throws, the using blocks still release the connection and command.
                 Conn.Close();
 
                 if ((Ds != null) && (Ds.Tables.Count > 0))
                     return Ds.Tables[0];
+                }
 
               
 
@@ -249,7 +250,7 @@ namespace LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 
 
                 // Rows with NUM_DOC of zero or less are excluded.
-                string strsql1 = string.Format("select UUID from {0} where dateadd(dd, datediff(dd, 0, FechaFacturacion), 0) >= dateadd(dd, datediff(dd, 0, '{1}'), 0) AND dateadd(dd, datediff(dd, 0, FechaFacturacion), 0) <= dateadd(dd, datediff(dd, 0, '{2}'), 0) AND NUM_DOC > 0;", TableName, fhaini.ToString("yyyy-MM-dd H:mm:ss"), fhafin.ToString("yyyy-MM-dd H:mm:ss"));
+                string strsql1 = string.Format("select UUID from {0} where dateadd(dd, datediff(dd, 0, FechaFacturacion), 0) >= dateadd(dd, datediff(dd, 0, '{1}'), 0) AND dateadd(dd, datediff(dd, 0, FechaFacturacion), 0) <= dateadd(dd, datediff(dd, 0, '{2}'), 0) AND NUM_DOC > 0;", TableName, fhaini.ToString("yyyy-MM-ddTHH:mm:ss"), fhafin.ToString("yyyy-MM-ddTHH:mm:ss"));
                 // The table name comes from this instance's ConnectionString, but the query runs
                 // on CONFIG.CONN_STRING_BOOK, so both must point at the same database.
                 var results = SqlHelper.ExecuteDatatable(strsql1, CONFIG.CONN_STRING_BOOK);
