@@ -21,6 +21,10 @@ namespace NorlaTix
         {
             filter.FolderOrTable = NormalizeTableName(filter.FolderOrTable);
             var data = GetFileDataFromDB(filter);
+            if (data == null)
+            {
+                return null;
+            }
 
             return new Document 
             { 
@@ -39,7 +43,12 @@ namespace NorlaTix
 
         private Stream GetFileDataFromDB(Filter filter)
         {
-            return new MemoryStream((byte[])SqlHelper.ExecuteScalar($"SELECT FileData FROM [{EscapeBracketName(filter.FolderOrTable)}] WHERE Id = {filter.NumericId}", _dbConnectionString));
+            var fileData = SqlHelper.ExecuteScalar($"SELECT FileData FROM [{EscapeBracketName(filter.FolderOrTable)}] WHERE Id = {filter.NumericId}", _dbConnectionString);
+            if (fileData == null)
+            {
+                return null;
+            }
+            return new MemoryStream((byte[])fileData);
         }
 
         public void SaveDocument(Document document)
