@@ -113,7 +113,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             {
                 if (key != null)
                 {
-                    foreach (RegistryKey subKey in key.GetSubKeyNames().Select(keyName => key.OpenSubKey(keyName)))
+                    foreach (string keyName in key.GetSubKeyNames())
+                    using (RegistryKey subKey = key.OpenSubKey(keyName))
                     {
                         displayName = subKey.GetValue("DisplayName") as string;
                         if (displayName != null && displayName.Contains(programName))
@@ -134,7 +135,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             {
                 if (key != null)
                 {
-                    foreach (RegistryKey subKey in key.GetSubKeyNames().Select(keyName => key.OpenSubKey(keyName)))
+                    foreach (string keyName in key.GetSubKeyNames())
+                    using (RegistryKey subKey = key.OpenSubKey(keyName))
                     {
                         displayName = subKey.GetValue("DisplayName") as string;
                         if (displayName != null && displayName.Contains(programName))
@@ -154,7 +156,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             {
                 if (key != null)
                 {
-                    foreach (RegistryKey subKey in key.GetSubKeyNames().Select(keyName => key.OpenSubKey(keyName)))
+                    foreach (string keyName in key.GetSubKeyNames())
+                    using (RegistryKey subKey = key.OpenSubKey(keyName))
                     {
                         displayName = subKey.GetValue("DisplayName") as string;
                         if (displayName != null && displayName.Contains(programName))
@@ -338,7 +341,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             }
             catch (Exception ex)
             {
-                throw new Exception($"InicializarNavegador: {ex.Message}");
+                MessageBox.Show($"InicializarNavegador: {ex.Message}", "Ha ocurrido un error", MessageBoxButtons.OK);
             }
         }
         private async void ConfigurarNavegador()
@@ -371,7 +374,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             }
             catch (Exception ex)
             {
-                throw new Exception($"ConfigurarNavegador: {ex.Message}");
+                MessageBox.Show($"ConfigurarNavegador: {ex.Message}", "Ha ocurrido un error", MessageBoxButtons.OK);
             }
         }
 
@@ -389,7 +392,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             }
             catch (Exception)
             {
-
+                throw;
             }
         }
 
