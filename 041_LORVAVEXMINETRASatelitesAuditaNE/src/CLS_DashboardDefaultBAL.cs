@@ -330,8 +330,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // The resource can name its source three ways, and all three are mapped to one
                 // source. The replacements run in order and are case-sensitive; the mixed-case
                 // name is replaced first, before the upper-case pattern is tried.
-                dataInfo.XMLContent = GetDecryptData(dashResource).Replace("PagosERPvsAuditaNET", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper())
-                    .Replace("PAGOSERPVSAUDITANET", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper())
+                dataInfo.XMLContent = Regex.Replace(GetDecryptData(dashResource).Replace("PagosERPvsAuditaNET", "PAGOSERPVSAUDITANET"),
+                    "(?<!RPT_AN_)PAGOSERPVSAUDITANET", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper())
                     .Replace("SQL Data Source 1", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper());
                 dataInfo.DashboardType = CLS_DashboardInfo.eDashboardType.eDashboard;
                 // Forced to true so this dashboard is always saved, whatever the stored record
