@@ -68,7 +68,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             {
                 // Only the failing method name and the message are kept; the inner exception is
                 // not attached.
-                throw new Exception(string.Format(string.Format("{0}: {1}", ex.TargetSite.Name, ex.Message)));
+                throw new Exception(string.Format("{0}: {1}", ex.TargetSite.Name, ex.Message));
             }
         }
 
@@ -95,7 +95,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format(string.Format("{0}: {1}", ex.TargetSite.Name, ex.Message)));
+                throw new Exception(string.Format("{0}: {1}", ex.TargetSite.Name, ex.Message));
             }
         }
 
@@ -212,7 +212,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format(ex.TargetSite.Name + ": " + ex.Message));
+                throw new Exception(string.Format("{0}: {1}", ex.TargetSite.Name, ex.Message));
             }
         }
     }
