@@ -66,9 +66,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 }
                 if (data_table_c.Count > 0)
                 {
-                    // cont is never incremented in the shown loop, so it stays 0 and the key
-                    // rewrite for later payrolls is never taken as the code stands; cont_1 is what
-                    // advances per payroll.
+                    // cont counts payrolls from 0 and drives the key rewrite for later payrolls;
+                    // cont_1 counts them from 1. Both advance once per payroll.
                     var cont = 0;
                     var cont_1 = 1;
 
@@ -267,6 +266,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                             // yields as many gRecibos rows as its payroll has lines.
                             row_NOM.Table.Rows.Add(row_NOM);
                         }
+                        cont++;
                         cont_1++;
                     }
                 }
