@@ -70,8 +70,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 				// these names so it can write to the tables configured for this company.
 				gMaestraDAl = new CLS_MAESTRA { ConnectionString = this.ConnectionString };
 				//TRASLADOS Y RETENCIONES
-				gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
-				gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
+				string headerImpTrasladosTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
+				string headerImpRetencionesTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
 
 				//COMPROBANTE
 				string HeaderGComprobanteENCtableName = gMaestraDAl.GetHeaderTableName("gComprobanteSATENC");
@@ -150,6 +150,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 						bool Send2ErrorFolder = true;
 
 						int IdgMaestra = 0;
+						TempInfo = new CLS_gMaestraInfo();
 						try
 						{
 							// Takes the file name between the last backslash and the last dot, so
@@ -305,8 +306,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 								if (pagosInfoList.Count == 0 && nominaEntity12List.Count == 0 && nominaEntityList.Count == 0)
 								{
 									string Error = gDAL.Save2(TempInfo, gComprobanteInfo, TrasladosList, RetencionesList,
-										"Aud_ImpuestosTraslados",
-										"Aud_ImpuestosRetenciones",
+										headerImpTrasladosTableName,
+										headerImpRetencionesTableName,
 										HeaderGComprobanteENCtableName,
 										DetailgComprobanteENCtableName,
 										TableImpuestoProducto,
@@ -345,8 +346,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 												TempInfo.uuid = string.Format("{0}-{1}", setuuid, contpago.ToString());
 												gComprobanteInfo.UUID = string.Format("{0}-{1}", setuuid, contpago.ToString());
 											}
-											string Error = gDAL.Save2(TempInfo, gComprobanteInfo, TrasladosList, RetencionesList, "Aud_ImpuestosTraslados",
-										"Aud_ImpuestosRetenciones",
+											string Error = gDAL.Save2(TempInfo, gComprobanteInfo, TrasladosList, RetencionesList, headerImpTrasladosTableName,
+										headerImpRetencionesTableName,
 										HeaderGComprobanteENCtableName,
 										DetailgComprobanteENCtableName,
 										TableImpuestoProducto,
@@ -386,8 +387,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 												gComprobanteInfo.UUID = string.Format("{0}-{1}", setuuid, contpago.ToString());
 											}
 
-											string Error = gDAL.Save2(TempInfo, gComprobanteInfo, TrasladosList, RetencionesList, "Aud_ImpuestosTraslados",
-										"Aud_ImpuestosRetenciones",
+											string Error = gDAL.Save2(TempInfo, gComprobanteInfo, TrasladosList, RetencionesList, headerImpTrasladosTableName,
+										headerImpRetencionesTableName,
 										HeaderGComprobanteENCtableName,
 										DetailgComprobanteENCtableName,
 										TableImpuestoProducto,
@@ -421,8 +422,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 												gComprobanteInfo.UUID = string.Format("{0}-{1}", setuuid, contpago.ToString());
 											}
 
-											string Error = gDAL.Save2(TempInfo, gComprobanteInfo, TrasladosList, RetencionesList, "Aud_ImpuestosTraslados",
-										"Aud_ImpuestosRetenciones",
+											string Error = gDAL.Save2(TempInfo, gComprobanteInfo, TrasladosList, RetencionesList, headerImpTrasladosTableName,
+										headerImpRetencionesTableName,
 										HeaderGComprobanteENCtableName,
 										DetailgComprobanteENCtableName,
 										TableImpuestoProducto,
@@ -528,7 +529,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 							// The XML is written to the log only when the UUID is 36 characters or
 							// fewer. UUIDs with an index appended, such as X-1, are longer and get
 							// an empty XML.
-							BitacoraInfo.XML = TempInfo == null || string.IsNullOrEmpty(TempInfo.XML) ? "" : TempInfo.uuid.Length > 36 ? "" : TempInfo.XML;
+							BitacoraInfo.XML = TempInfo == null || string.IsNullOrEmpty(TempInfo.XML) ? "" : (TempInfo.uuid ?? "").Length > 36 ? "" : TempInfo.XML;
 							// Files that failed before parsing have no Origen and are logged as
 							// "Desconocido".
 							BitacoraInfo.Origen = string.IsNullOrEmpty(TempInfo.Origen) ? "Desconocido" : TempInfo.Origen;
