@@ -701,12 +701,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 CargarEstructuraTabla(dtCatalago);
             }
 
-            // The pattern deletes any non-CR character followed by a bare LF, together with that
-            // character. This joins lines broken inside a field before splitting on CRLF lines.
-            // The file on disk is rewritten in place.
-            File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"[^\r]\n", ""));
-            StreamReader file = new StreamReader(path);
-
+            // The pattern deletes any bare LF that is not preceded by a CR. This joins lines broken
+            // inside a field before splitting on CRLF lines. Files with CRLF endings are rewritten
+            // in place; files without any CRLF are read as they are.
+            string contenido = File.ReadAllText(path);
+            if (contenido.Contains("\r\n"))
+            {
+                File.WriteAllText(path, Regex.Replace(contenido, @"(?<!\r)\n", ""));
+            }
+            using (StreamReader file = new StreamReader(path))
+            {
             DataRow rCatalogo;
             string row = string.Empty;
             string[] metadatos;
@@ -794,7 +798,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     dtCatalago.Rows.Add(rCatalogo);
                 }
             }
-            file.Close();
+            }
             return dtCatalago;
         }
 
@@ -1203,8 +1207,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     }
 
                     DataRow[] row = Metadatos.Select(Filto);
-                    // Totales accumulates across days until the limit is hit and is then reset, so
-                    // the total stored on a range is the running sum of its days.
+                    // Totales accumulates across days until the limit is hit and then restarts with
+                    // the new range's first day, so the total stored on a range is the running sum
+                    // of its days.
                     Totales += row.Length;
 
                     rango.Final = FechaFinal;
@@ -1234,9 +1239,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                             }
 
                             rango = new Rango() { Id = IdFecha, Inicial = FechaInicial.AddDays(valida) };
+                            // El siguiente ciclo vuelve a contar el día inicial del nuevo rango.
+                            i--;
                         }
 
-                        Totales = 0;
+                        Totales = valida == 0 ? row.Length : 0;
                     }
                     rango.TotalComprobantes = Totales;
                     // A new Id is added to the list only once. Later iterations for the same range
