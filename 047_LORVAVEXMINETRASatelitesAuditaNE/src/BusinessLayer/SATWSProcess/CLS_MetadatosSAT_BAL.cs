@@ -113,9 +113,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         /// </summary>
         public DataTable ImportMetadata(DataTable data)
         {
+            SqlConnection connTemp = null;
             try
             {
-                SqlConnection connTemp = new SqlConnection(ConnectionString);
+                connTemp = new SqlConnection(ConnectionString);
                 connTemp.Open();
                 CLS_UtilImport importData = new CLS_UtilImport();
                 string desctBook = CLS_MetadatosSAT_BAL.BookName;
@@ -125,8 +126,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 // procedure call.
                 string _template = CreateBookTemp(CLS_MetadatosSAT_BAL.BookName, TableTemp, ref connTemp, data);
                 // InsertTable reports failure as a returned message rather than an exception, and
-                // that message is not checked here.
-                InsertTable(data, TableTemp, ref connTemp);
+                // a non-empty message stops the import.
+                string insertResult = InsertTable(data, TableTemp, ref connTemp);
+                if (!string.IsNullOrEmpty(insertResult))
+                    throw new Exception(insertResult);
                 //Se quita hora por cambio en tabla
                 string query = "SELECT ";
                 foreach (string s in _template.Split(','))
@@ -154,6 +157,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             catch (Exception exp)
             {
                 throw new Exception("ImportMetadata: " + exp.Message);
+            }
+            finally
+            {
+                if (connTemp != null)
+                    connTemp.Dispose();
             }
         }
 
@@ -364,23 +372,23 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                         //Mas de 500
                         //1: Emitidos 2: Recibidos 3: Ambos
-                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).MasQuinientos = _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).MasQuinientos == Diario.TiposComprobante.Recibidos ? Diario.TiposComprobante.Ambos : Diario.TiposComprobante.Emitidos;
+                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).MasQuinientos |= Diario.TiposComprobante.Emitidos;
 
                         //1: Emitidos 2: Recibidos 3: Ambos
-                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).Actualizado = _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).Actualizado == Diario.TiposComprobante.Recibidos ? Diario.TiposComprobante.Ambos : Diario.TiposComprobante.Emitidos;
+                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).Actualizado |= Diario.TiposComprobante.Emitidos;
                     }
                     else
                     {
-                        // This mirrors the emitted branch: a day already marked Emitidos becomes
-                        // Ambos; otherwise it becomes Recibidos.
+                        // This mirrors the emitted branch: a day already marked Emitidos or Ambos
+                        // becomes Ambos; otherwise it becomes Recibidos.
                         _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).CantidadRecibidoSAT = BgMetadatosSAT.ConteoMetadatosRecibidos(iMetadatosSAT.FechaEmision.ToShortDateString(), _compania.Rfc, builderconnection);
 
                         //Mas de 500
                         //1: Emitidos 2: Recibidos 3: Ambos
-                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).MasQuinientos = _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).MasQuinientos == Diario.TiposComprobante.Emitidos ? Diario.TiposComprobante.Ambos : Diario.TiposComprobante.Recibidos;
+                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).MasQuinientos |= Diario.TiposComprobante.Recibidos;
 
                         //1: Emitidos 2: Recibidos 3: Ambos
-                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).Actualizado = _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).Actualizado == Diario.TiposComprobante.Emitidos ? Diario.TiposComprobante.Ambos : Diario.TiposComprobante.Recibidos;
+                        _DiariosMetadatosSAT.Find(x => x.Fecha.ToShortDateString() == iMetadatosSAT.FechaEmision.ToShortDateString()).Actualizado |= Diario.TiposComprobante.Recibidos;
                     }
                 }
 
@@ -552,16 +560,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     _Diarios.Rows.Add(newRow);
                 }
 
-                // dtSolicitudInfoEstatus must hold at least two rows, because x starts at 1.
-                // Consecutive FechaInicial values bound the half-open window [Fecha1, Fecha2) that
-                // each request covers.
+                // With fewer than two rows in dtSolicitudInfoEstatus no day is tagged, because x
+                // starts at 1. Consecutive FechaInicial values bound the half-open window
+                // [Fecha1, Fecha2) that each request covers.
                 int i = 0, x = 1, k = 0;
 
-                DateTime Fecha1 = Convert.ToDateTime(dtSolicitudInfoEstatus.Rows[i]["FechaInicial"]);
-                DateTime Fecha2 = Convert.ToDateTime(dtSolicitudInfoEstatus.Rows[x]["FechaInicial"]);
+                DateTime Fecha1 = dtSolicitudInfoEstatus.Rows.Count > x ? Convert.ToDateTime(dtSolicitudInfoEstatus.Rows[i]["FechaInicial"]) : DateTime.MinValue;
+                DateTime Fecha2 = dtSolicitudInfoEstatus.Rows.Count > x ? Convert.ToDateTime(dtSolicitudInfoEstatus.Rows[x]["FechaInicial"]) : DateTime.MinValue;
 
                 //Operación para llegar a la parte del codigo ya analizada y no revisar codigo de antemano ya revisado
-                if (_Diarios.Rows.Count > 0)
+                if (_Diarios.Rows.Count > 0 && dtSolicitudInfoEstatus.Rows.Count > x)
                 {
                     // The days are walked in order, and the request pointers only move forward.
                     // Both tables are assumed to be sorted by date ascending.
@@ -590,6 +598,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                             _Diarios.Rows[k]["idsolicitud"] = dtSolicitudInfoEstatus.Rows[i]["idsolicitud"];
                             k++;
                         }
+                        else if (FechaAnalisis.Date < Fecha1.Date)
+                        {
+                            k++;
+                        }
                         else
                         {
                             //Cuando la condción es verdadera aumento un valor para cambiar de fecha de búsqueda
@@ -604,7 +616,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                                 x++;
                             }
                         }
-                    } while (k < _Diarios.Rows.Count);
+                    } while (k < _Diarios.Rows.Count && x < dtSolicitudInfoEstatus.Rows.Count);
                 }
 
                 DataSet ds = new DataSet()
