@@ -143,9 +143,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                         int countImportedCFDIEmitoRec = RequestUserDAL.GetCountImportedMetadata(Convert.ToDateTime(tableRow[FechaInicial]), Convert.ToDateTime(tableRow[FechaFinal]), Convert.ToInt32(tableRow[TipoComprobante]));
                         // Integer division: 37 imported of 40 total gives 3700 / 40 = 92, not
-                        // 92.5. A TotalComprobantes of zero throws DivideByZeroException, which is
-                        // rethrown from this method.
-                        tableRow["Avance"] = (countImportedCFDIEmitoRec * 100 / Convert.ToInt32(tableRow["TotalComprobantes"]));
+                        // 92.5. A TotalComprobantes of zero gives an Avance of 0.
+                        int totalComprobantes = Convert.ToInt32(tableRow["TotalComprobantes"]);
+                        tableRow["Avance"] = totalComprobantes != 0 ? (countImportedCFDIEmitoRec * 100 / totalComprobantes) : 0;
 
                         if (Convert.ToDouble(tableRow["Avance"].ToString()) >= 100)
                         {
@@ -380,8 +380,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     string TipoComprobante = "TipoComprobante";
 
                     int countImportedCFDIEmitoRec = Dal.GetCountImportedMetadata(Convert.ToDateTime(tableRow[FechaInicial]), Convert.ToDateTime(tableRow[FechaFinal]), Convert.ToInt32(tableRow[TipoComprobante]));
-                    // Same integer rounding and zero-total division as in GetSolicitudes.
-                    tableRow["Avance"] = countImportedCFDIEmitoRec * 100 / Convert.ToInt32(tableRow["TotalComprobantes"]);
+                    // Same integer rounding and zero-total handling as in GetSolicitudes.
+                    int totalComprobantes = Convert.ToInt32(tableRow["TotalComprobantes"]);
+                    tableRow["Avance"] = totalComprobantes != 0 ? (countImportedCFDIEmitoRec * 100 / totalComprobantes) : 0;
 
                     if (Convert.ToDouble(tableRow["Avance"].ToString()) >= 100)
                     {
