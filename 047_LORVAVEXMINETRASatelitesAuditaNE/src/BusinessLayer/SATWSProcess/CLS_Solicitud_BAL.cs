@@ -480,6 +480,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
 
                 CompaniaInfo = CompaniaBAL.GetCompaniaInfo();
             }
+            if (CompaniaInfo == null){
+                return string.Empty;
+            }
             if (!string.IsNullOrEmpty(CompaniaInfo.RazonSocial)){
                 return CompaniaInfo.RazonSocial;
             }
