@@ -43,7 +43,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         private CLS_EnvioSolicitudUsuario envioSolicitudUsuario = new CLS_EnvioSolicitudUsuario();
         private CLS_SolicitudUsuario_BAL solicitudUsuarioBAL = new CLS_SolicitudUsuario_BAL();
         private CLS_rutasolicitudesBAL rutasolicitudesBAL = new CLS_rutasolicitudesBAL();
-        private CLS_Verificacion_BAL VerificacionBAL;
+        private CLS_Verificacion_BAL VerificacionBAL = new CLS_Verificacion_BAL();
         private CLS_ImportacionCFDI_BAL ImportacionCFDIBAL = new CLS_ImportacionCFDI_BAL();
         private CLS_rutasolicitudesInfo RutaSolicitudInfo = new CLS_rutasolicitudesInfo();
 
@@ -319,6 +319,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     case CLS_AccionInfo.Acciones.Detener:                   { ExecuteDetener (SolicitudSat); break; }
                     case CLS_AccionInfo.Acciones.Importar:                  { ExecuteImportar(SolicitudSat); break; }
                     case CLS_AccionInfo.Acciones.MarcarExtraido:            { ExecuteMarcarExtraido(SolicitudSat); break; }
+                    case CLS_AccionInfo.Acciones.ValidarImportacion:        { ExecuteValidarImportancion(SolicitudSat); break; }
                     case CLS_AccionInfo.Acciones.MarcarImportado:           { ExecuteMarcarImportado(SolicitudSat); break; }
                     case CLS_AccionInfo.Acciones.DeterminarFallaImportacion:{ ExecuteDeterminarFallaImportacion(SolicitudSat); break; }
                     case CLS_AccionInfo.Acciones.ReintentarImportacion:     { ExecuteReintentarImportacion(SolicitudSat);break; }
@@ -390,6 +391,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         {
             try
             {
+                statusA = ConvertToEstatusAuditaNet(solicitudInfoSAT.EstatusAuditaNET);
                 if (!GralConfigInfo.EsDemo)
                 {
                     // The round trip through the sortable "s" format drops fractional seconds
@@ -471,8 +473,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 if (Days > 0)
                 {
                     // Halves whole-day ranges. For a range from S to S+10 days, Days becomes 5:
-                    // the first part runs from S to S+5 days and the second from S+6 days to S+10
-                    // days. A one-day span keeps Days at 1, giving S..S and S+1 day..end.
+                    // the first part runs from S to S+5 days and the second from S+5 days plus one
+                    // second to S+10 days. A one-day span keeps Days at 1, giving S..S and S+1s..end.
                     // span.Days truncates, so 1.5 days counts as 1.
                     if (Days >= 2) { Days = Days / 2; };
                     // Always two iterations. Each one sets the date properties and then calls
@@ -486,9 +488,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         }
                         else
                         {
-                            // The second half starts one day after the first half's end, so the
-                            // two halves do not overlap by a whole day.
-                            fechaInicio = Convert.ToDateTime(fechaFin.AddDays(1).ToString("s"));
+                            // The second half starts one second after the first half's end, so the
+                            // two halves do not share a boundary instant.
+                            fechaInicio = Convert.ToDateTime(fechaFin.AddSeconds(1).ToString("s"));
                             fechaFin    = Convert.ToDateTime(fechaFinSAT);
                         }
 
@@ -543,7 +545,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             {
                 CLS_controlsolicitudInfo controlsolicitudSAT = new CLS_controlsolicitudInfo
                 {
-                    idsolicitud = idSolicitud,
+                    idsolicitud = solicitudInfoSAT.IdSolicitud,
                     idSolicitudUsuario = solicitudInfoSAT.IdSolicitudUsuario,
                     accion = CLS_AccionInfo.Acciones.Dividir,
                     estatusA = statusA,
@@ -568,6 +570,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         {
             try
             {
+                iVerificacion = null;
                 if(!GralConfigInfo.EsDemo)
                 { 
                     statusA = ConvertToEstatusAuditaNet(solicitudInfoSAT.EstatusAuditaNET);
@@ -675,8 +678,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 solicitudInfoSAT.EstatusAuditaNET = ConvertToEstatusSolicitudInfoSAT(statusN);
                 controlsolicitudBAL.Save(controlsolicitudSAT);
                 
-                // iVerificacion is only assigned in the non-demo path. Because it is a field, it
-                // keeps its value between calls.
+                // iVerificacion is only assigned in the non-demo path. It is cleared at the start
+                // of each call.
                 if (iVerificacion != null)
                 {
                     // A code other than 5000 overwrites the request's code and message with the
@@ -1023,6 +1026,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                 switch (lastcontrol.estatusA)
                 {
+                    default:
+                    {
+                        throw new Exception("Estatus de control no valido");
+                    }
                     case valEstatus.EnColaDescarga:
                     {
                         // A download still queued after hrsVida hours expires instead of retrying.
@@ -1041,8 +1048,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     case valEstatus.Descargando:
                     {
                         // Up to two attempts in Descargando, the last code decides the route.
-                        // After that the request is split. A code outside the listed cases leaves
-                        // statusN as the previous step set it.
+                        // After that the request is split. A code outside the listed cases stops
+                        // the request as DetenidoPorSAT.
                         if (controlsolicitudBAL.GetCantidadDeIntentos(solicitudInfoSAT.IdSolicitudUsuario, solicitudInfoSAT.IdSolicitud, lastcontrol.estatusA) <= 2)
                         {
                             switch (lastcontrol.codigo)
@@ -1058,6 +1065,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                                     statusN = valEstatus.PorDividir;
                                     mensaje = "La solicitud se ha dividido";
                                     break;
+                                default:
+                                    throw new Exception("Codigo de control no valido");
                             } 
                         }
                         else
@@ -1226,12 +1235,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             }
             finally 
             {
-                // The control row is recorded under the MarcarDescargada action, not Extraer.
+                // The control row is recorded under the Extraer action.
                 CLS_controlsolicitudInfo controlsolicitudSAT = new CLS_controlsolicitudInfo
                 {
                     idsolicitud = solicitudInfoSAT.IdSolicitud,
                     idSolicitudUsuario = solicitudInfoSAT.IdSolicitudUsuario,
-                    accion = CLS_AccionInfo.Acciones.MarcarDescargada,
+                    accion = CLS_AccionInfo.Acciones.Extraer,
                     estatusA = statusA,
                     estatusN = statusN,
                     resultado = solicitudInfoSAT.CodEstatus,
@@ -1617,7 +1626,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 {
                     idsolicitud = solicitudInfoSAT.IdSolicitud,
                     idSolicitudUsuario = solicitudInfoSAT.IdSolicitudUsuario,
-                    accion = CLS_AccionInfo.Acciones.DeterminarFallaExtraccion,
+                    accion = CLS_AccionInfo.Acciones.DeterminarFallaImportacion,
                     estatusA = statusA,
                     estatusN = statusN,
                     resultado = solicitudInfoSAT.CodEstatus,
@@ -1973,7 +1982,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 // throw, and the catch writes to the console instead.
                 string sPathName = Path.Combine(TempPath, string.Format("LOG_ANDG_{0}.txt", DateTime.Now.ToString("yyyy-MM-dd")));
                 // The "s fff" format gives the sortable timestamp followed by milliseconds.
-                string sContent = string.Format("{0} - {1}{2}", DateTime.Now.ToString("s fff"), msg, Environment.NewLine);
+                string sContent = string.Format("{0} - {1}{2}", DateTime.Now.ToString("yyyy-MM-dd'T'HH:mm:ss fff"), msg, Environment.NewLine);
 
                 File.AppendAllText(sPathName, sContent);
             }
