@@ -209,7 +209,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 CLS_controlsolicitudInfo controlsolicitudInfo = new CLS_controlsolicitudInfo();
                 controlsolicitudInfo.idsolicitud = solicitudInfoSAT.IdSolicitud;
                 controlsolicitudInfo.idSolicitudUsuario = solicitudInfoSAT.IdSolicitudUsuario;
-                controlsolicitudInfo.accion = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_AccionInfo.Acciones.ReintentarDescarga;
+                controlsolicitudInfo.accion = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_AccionInfo.Acciones.ReintentarImportacion;
                 controlsolicitudInfo.estatusA = ConvertToEstatusAuditaNet(estatusA);
                 controlsolicitudInfo.estatusN = ConvertToEstatusAuditaNet(estatusN);
                 controlsolicitudInfo.resultado = "Importando";
@@ -300,8 +300,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 if (numDays > 0)
                 {
                     // With exactly one day the offset stays at 1 instead of halving to 0. The
-                    // first child then ends one day before lastDate and the second child starts on
-                    // lastDate.
+                    // first child then ends one day before lastDate and the second child starts one
+                    // second after that.
                     if (numDays >= 2)
                     {
                         numDays = numDays / 2;
@@ -322,10 +322,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         }
                         else
                         {
-                            // The second child starts one day after the first child's end. For the
-                            // 10-day example it covers lastDate - 4 days through lastDate, so the
-                            // two children do not overlap.
-                            fInit = System.Convert.ToDateTime(fFinal.AddDays(1).ToString("s"));
+                            // The second child starts one second after the first child's end. For
+                            // the 10-day example it covers lastDate - 5 days plus one second through
+                            // lastDate, so the two children neither overlap nor leave a gap.
+                            fInit = System.Convert.ToDateTime(fFinal.AddSeconds(1).ToString("s"));
                             fFinal = System.Convert.ToDateTime(lastDate);
                         }
 
@@ -424,6 +424,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     case LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.ExtraccionFallida: return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo.valEstatus.ExtraccionFallida;
                     case LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.ImportacionFallida: return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo.valEstatus.ImportacionFallida;
                     case LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.Recuperacion: return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo.valEstatus.Recuperacion;
+                    case LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.RecuperacionFallida: return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo.valEstatus.RecuperacionFallida;
                     case LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.Descargada: return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo.valEstatus.Descargada;
                     case LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.NoRespondida: return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo.valEstatus.NoRespondida;
                     case LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo.Estatus.Finalizado: return LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_EstatusInfo.valEstatus.Finalizado;
