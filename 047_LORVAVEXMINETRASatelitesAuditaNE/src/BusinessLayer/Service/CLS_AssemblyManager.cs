@@ -50,8 +50,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         private CLS_AssemblyProxy proxy;
 
         /// <summary>
-        /// Calling this again replaces the stored domain and proxy without unloading the earlier
-        /// domain.
+        /// Calling this again unloads the earlier domain before replacing the stored domain and
+        /// proxy.
         /// </summary>
         public void LoadAssembly(string DomainName, string AssemblyPath)
         {
@@ -73,6 +73,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 Evidence evidence = new Evidence(AppDomain.CurrentDomain.Evidence);
 
                 //Create a domain to load the assembly
+                UnloadAssembly();
                 LoadedAssembly = AppDomain.CreateDomain(DomainName, evidence, setup);
 
                 //Create the proxy inside the new domain
@@ -89,8 +90,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         }
 
         /// <summary>
-        /// Failures while unloading are swallowed; the domain and proxy fields are left set
-        /// afterwards.
+        /// Failures while unloading are swallowed; the domain and proxy fields are cleared after a
+        /// successful unload.
         /// </summary>
         public void UnloadAssembly()
         {
@@ -99,6 +100,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 if (LoadedAssembly != null)
                 {
                     AppDomain.Unload(LoadedAssembly);
+                    LoadedAssembly = null;
+                    proxy = null;
                 }
             }
             catch { }
