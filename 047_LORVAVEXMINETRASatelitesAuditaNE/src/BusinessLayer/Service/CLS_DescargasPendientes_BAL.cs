@@ -127,9 +127,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
         public List<CLS_SolicitudInfo> GetAll()
         {
-            // Returns the shared list without taking the lock. Callers reading it race with Add
-            // and Remove from other threads.
-            return _SolicitudesSat;
+            // Returns a copy of the shared list taken under the lock, so callers can read it
+            // while Add and Remove run on other threads.
+            lock (_SolicitudesSat)
+            {
+                return new List<CLS_SolicitudInfo>(_SolicitudesSat);
+            }
         }
     }
 }
