@@ -126,9 +126,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
         public List<CLS_SolicitudInfo> GetAll()
         {
-            // Returns the shared list without locking. Callers must not assume it stays unchanged
-            // while they read it.
-            return _SolicitudesSat;
+            // Returns a copy of the shared list taken under the lock, so later changes to the shared
+            // list do not affect it.
+            lock (_SolicitudesSat)
+            {
+                return new List<CLS_SolicitudInfo>(_SolicitudesSat);
+            }
         }
     }
 }
