@@ -95,10 +95,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 int StepImport = 3;
                 if (!RLocal) StepImport--;
                 if (!RCentral) StepImport--;
-                ChangeStatusProgress(StepImport, ImportBAL.ProgressImport, null, ImportBAL.MssgByXML);
-                // Stops polling once the import itself reports 100.
-                if (ImportBAL.ProgressImport == 100)
-                    ImportTimer.Stop();
+                lock (ProgressLock)
+                {
+                    if (!ImportTimer.Enabled) return;
+                    ChangeStatusProgress(StepImport, ImportBAL.ProgressImport, null, ImportBAL.MssgByXML);
+                    // Stops polling once the import itself reports 100.
+                    if (ImportBAL.ProgressImport == 100)
+                        ImportTimer.Stop();
+                }
             }
             catch
             {
@@ -111,6 +115,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         /// while the import runs.
         /// </summary>
         private System.Timers.Timer ImportTimer = new System.Timers.Timer();
+        private readonly object ProgressLock = new object();
 
         public void StartProcess(int SolicitudId)
         {
@@ -233,6 +238,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 }
                 ChangeEstatus(ref SInfo, SInfo.EstatusAuditaNET);
                 Processing = false;
+                throw;
             }
         }
         private void ImportProcessCompleted(RunWorkerCompletedEventArgs e)
@@ -259,8 +265,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 if (!RCentral) StepImport--;
                 // -1 leaves the progress bar as it is, so a failed import keeps the last
                 // percentage the timer reported.
-                ChangeStatusProgress(StepImport, String.IsNullOrWhiteSpace(MssgImport) ? 100 : -1, String.IsNullOrWhiteSpace(MssgImport) ? "Completo" : "Error", String.IsNullOrWhiteSpace(MssgImport) ? "OK" : MssgImport);
-                ImportTimer.Stop();
+                lock (ProgressLock)
+                {
+                    ChangeStatusProgress(StepImport, String.IsNullOrWhiteSpace(MssgImport) ? 100 : -1, String.IsNullOrWhiteSpace(MssgImport) ? "Completo" : "Error", String.IsNullOrWhiteSpace(MssgImport) ? "OK" : MssgImport);
+                    ImportTimer.Stop();
+                }
+                if (!String.IsNullOrWhiteSpace(MssgImport))
+                    throw new Exception(MssgImport);
                 //*********
                 CLS_SolicitudInfo SInfo = SolicitudInfo;
                 //Actualizar en el servidor el estatus
@@ -318,7 +329,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         Paquetes.Add(D.RutaZip = FixPath(D.RutaZip));
                 //**********************************************************************
                 //EXTRACCIÓN
-                ExecuteExtraccionAutomatica(ref solicitudInfoSAT, Paquetes);
+                if (ExecuteExtraccionAutomatica(ref solicitudInfoSAT, Paquetes) == null)
+                    return CLS_EstatusInfo.valEstatus.ExtraccionFallida;
                 return CLS_EstatusInfo.valEstatus.Extraido;
             }
             catch
@@ -540,7 +552,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             //*********
             ImportTimer.Start();
             //*********
-            string ResultImportacion = ImportBAL.WS_Import();
+            string ResultImportacion;
+            try
+            {
+                ResultImportacion = ImportBAL.WS_Import();
+            }
+            catch
+            {
+                ImportTimer.Stop();
+                throw;
+            }
             //**************
             ImportProcessCompleted(new RunWorkerCompletedEventArgs(ResultImportacion, null, false));
         }
