@@ -126,9 +126,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
         public List<CLS_SolicitudInfo> GetAll()
         {
-            // Returns the shared list itself, outside the lock, so concurrent changes are visible
-            // to the caller.
-            return _SolicitudesSat;
+            // Returns a copy taken under the lock, so later changes are not visible to the caller.
+            lock (_SolicitudesSat)
+            {
+                return new List<CLS_SolicitudInfo>(_SolicitudesSat);
+            }
         }
     }
 }
