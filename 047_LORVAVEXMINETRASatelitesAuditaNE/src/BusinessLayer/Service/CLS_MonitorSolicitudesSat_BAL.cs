@@ -44,7 +44,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 // Start can be called again after a previous run, so the old token source is
                 // released before a new one is made.
-                if (MonitoringTokenSource != null) MonitoringTokenSource.Dispose();
+                if (MonitoringTokenSource != null) { MonitoringTokenSource.Cancel(); MonitoringTokenSource.Dispose(); }
                 MonitoringTokenSource = new CancellationTokenSource();
                 // LongRunning gives the loop a thread of its own instead of holding a pool thread
                 // for the life of the service.
@@ -77,7 +77,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             // Each check runs on its own task, guarded by its _bChecking flag, which the check
             // clears in its finally block. So at most one instance of each check runs at a time,
             // and a slow check does not hold up the others.
-            while (!MonitoringTokenSource.IsCancellationRequested)
+            var source = MonitoringTokenSource;
+            if (source == null) return;
+            CancellationToken token = source.Token;
+            while (!token.IsCancellationRequested)
             {
                 try
                 {
@@ -87,37 +90,37 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     if (!_bCheckingServer)
                     {
                         _bCheckingServer = true;
-                        Task.Factory.StartNew(() => CheckingServer(), MonitoringTokenSource.Token);
+                        Task.Factory.StartNew(() => CheckingServer(), token);
                     }
 
                     if (!_bCheckingRequests)
                     {
                         _bCheckingRequests = true;
-                        Task.Factory.StartNew(() => CheckingRequests(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), MonitoringTokenSource.Token);
+                        Task.Factory.StartNew(() => CheckingRequests(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), token);
                     }
 
                     if (!_bCheckingDownloads)
                     {
                         _bCheckingDownloads = true;
-                        Task.Factory.StartNew(() => CheckingDownloads(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), MonitoringTokenSource.Token);
+                        Task.Factory.StartNew(() => CheckingDownloads(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), token);
                     }
 
                     if (!_bCheckingExtractions)
                     {
                         _bCheckingExtractions = true;
-                        Task.Factory.StartNew(() => CheckingExtracctions(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), MonitoringTokenSource.Token);
+                        Task.Factory.StartNew(() => CheckingExtracctions(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), token);
                     }
 
                     if (!_bCheckingImportations)
                     {
                         _bCheckingImportations = true;
-                        Task.Factory.StartNew(() => CheckingImportations(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), MonitoringTokenSource.Token);
+                        Task.Factory.StartNew(() => CheckingImportations(_ConfigMonitor, PROCNASA.GLOBAL.CONFIG), token);
                     }
 
                     if (!_bCheckingTray)
                     {
                         _bCheckingTray = true;
-                        Task.Factory.StartNew(() => CheckingTray(), MonitoringTokenSource.Token);
+                        Task.Factory.StartNew(() => CheckingTray(), token);
                     }
 
                 }
@@ -182,6 +185,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         // requests and engines are loaded, then restored below, so the engines
                         // built here get the project connection.
                         PROCNASA.GLOBAL.CONFIG.SystemConnectionString = connection;
+                        try
+                        {
                         if (solicitud_BAL_Defualt == null)
                         {
                             solicitud_BAL_Defualt = new Core.BusinessLayer.SATWSProcess.CLS_Solicitud_BAL();
@@ -202,9 +207,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         if (sol == null)
                             _SolicitudesBAL.Add(new SolicitudSAT_BAL(connection) { ProjectId = ProjectId });
 
+                        }
+                        finally
+                        {
                         // Restores the main connection string so the next project, and the other
                         // checks, start from the main configuration.
                         PROCNASA.GLOBAL.CONFIG.SystemConnectionString = cadPrincipal;
+                        }
 
                     }
 
@@ -292,9 +301,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     {
                         foreach (var iSol in TempSolicitudes)
                         {
-                            // The lookup here uses IdSolicitud alone, while every other lookup
-                            // pairs Id with ProjectId.
-                            CLS_SolicitudInfo solicitudSat = _SolicitudesPendientes.Find(iSol.IdSolicitud);
+                            // The lookup here pairs Id with ProjectId, like every other lookup.
+                            CLS_SolicitudInfo solicitudSat = _SolicitudesPendientes.FindByIdAndIdProject(iSol.Id, iSol.ProjectId);
                             if (solicitudSat != null)
                             {
 
@@ -445,12 +453,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     PROCNASA.GLOBAL.CONFIG = _Config99;
 
                     var clients = ConnectedClientBal.FindClientsByProcess("DESCARGA");
+                    int iniciadas = 0;
 
                     foreach (CLS_SolicitudInfo iDescarga in _DescargasPendientes.GetAll())
                     {
-                        // The client count is read once before the loop, so several requests can
-                        // start in the same pass while that count is still within the limit.
-                        if (clients != null && clients.Count <= monitor.Configuracion.DescargasSimultaneas && !iDescarga.Procesando)
+                        // The client count is read once before the loop, and each download started
+                        // in this pass is added to it, so the pass stays within the limit.
+                        if (clients != null && clients.Count + iniciadas <= monitor.Configuracion.DescargasSimultaneas && !iDescarga.Procesando)
                         {
                             var smart = _SmartsBAL.Find(x => { return x.ProjectId == iDescarga.ProjectId; });
                             if (smart != null)
@@ -459,6 +468,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                 // start the same download twice. It stays set here, and this loop
                                 // never clears it.
                                 iDescarga.Procesando = true;
+                                iniciadas++;
                                 // Each engine run gets its own task, so one slow request does not
                                 // hold up this check or the next pass.
                                 Task.Factory.StartNew(() => _PerformAction.ExecuteSmart(smart, iDescarga));
