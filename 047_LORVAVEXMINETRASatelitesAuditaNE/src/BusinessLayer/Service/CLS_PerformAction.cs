@@ -216,15 +216,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // Se espera la señal con un tiempo máximo (WaitOne con tiempo de espera)
                 bool timeOut = ManualResetEvent.WaitOne(600000);
 
-                // WaitOne returns false after 600000 ms (10 minutes) without a signal. TimeOut is
-                // then recorded, but the method keeps waiting with no limit until the worker
-                // signals. It therefore never returns while the worker is still running.
+                // WaitOne returns false after 600000 ms (10 minutes) without a signal. TimeOut and
+                // the TIME_OUT status are then recorded and the method returns. The event is left
+                // to the still running worker, which signals it later.
                 if (!timeOut)
                 {
                     result.TimeOut = true;
 
-                    ManualResetEvent.WaitOne();
+                    result.Status = eTaskStatus.TIME_OUT;
+                    return result;
                 }
+                ManualResetEvent.Dispose();
                 return result;
             }
             catch (Exception ex)
@@ -243,6 +245,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // Cancelling in finally stops the monitoring loop on every exit path, including an
                 // exception.
                 cancellationTokenSource.Cancel();
+                cancellationTokenSource.Dispose();
             }
         }
         /// <summary>
@@ -292,6 +295,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // assembly and may not be the same runtime type as the local Response. Only OK,
                 // Description and Data are copied, so Id keeps its default. A property of a
                 // different type makes the cast throw, and the step is reported as ERROR.
+                if (response == null)
+                {
+                    throw new Exception("No se obtuvo una respuesta después de ejecutar el proceso.");
+                }
                 PROCNASA.BusinessLayer.CLS_ServerZeroClient.Response cLS_ServerZeroClientResponse = new PROCNASA.BusinessLayer.CLS_ServerZeroClient.Response();
                 foreach (var prop in response.GetType().GetProperties())
                 {
