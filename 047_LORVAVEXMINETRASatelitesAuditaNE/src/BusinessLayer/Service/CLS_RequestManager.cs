@@ -84,7 +84,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         {
             string CurrentPath = AppDomain.CurrentDomain.BaseDirectory;
 
-            if (PROCNASA.GLOBAL.CONFIG != null || string.IsNullOrEmpty(PROCNASA.GLOBAL.CONFIG.DbSystem))
+            if (PROCNASA.GLOBAL.CONFIG == null || string.IsNullOrEmpty(PROCNASA.GLOBAL.CONFIG.DbSystem))
             {
                 // The connection strings are copied from the loaded configuration into the fields
                 // used at run time, and the system key is fixed to "AuditaNET".
@@ -101,7 +101,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             if (Funciones.EsMultiEmpresa())
             {
                 string Folder = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\", "");
-                if (PROCNASA.GLOBAL.CONFIG_CORP != null || string.IsNullOrWhiteSpace(PROCNASA.GLOBAL.CONFIG_CORP.DbMinetraServer))
+                if (PROCNASA.GLOBAL.CONFIG_CORP == null || string.IsNullOrWhiteSpace(PROCNASA.GLOBAL.CONFIG_CORP.DbMinetraServer))
                 {
                     PROCNASA.GLOBAL.CONFIG_CORP = new PROCNASA.BusinessLayer.CLS_ConfigCorp("MinetraCorp", CurrentPath);
                     PROCNASA.GLOBAL.CONFIG_CORP.Read();
