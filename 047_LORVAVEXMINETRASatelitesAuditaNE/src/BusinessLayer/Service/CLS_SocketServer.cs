@@ -212,8 +212,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 //Se desserializa el objeto response
                 var Response = CLS_Json.DeserializeObject(Data, typeof(CLS_ServerZeroClient.Response)) as CLS_ServerZeroClient.Response;
 
-                // The match is looked up but its result is not used.
-                PendingRequests.Find(Response.RequestId);
+                // The request sent with this id gets the response, which ends its wait in SendRequest.
+                CLS_StoredRequest_Info requestInfo = StoredRequestsBal.FindStoredRequestInfo(Response.RequestId);
+                if (requestInfo != null)
+                    requestInfo.response = Response;
             }
             catch (Exception ex)
             {
@@ -281,6 +283,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     var RequestMessage = CLS_Json.SerializeObject(new CLS_ServerZeroClient.MessageType { Type = CLS_ServerZeroClient.eMessageType.Request, Data = CLS_Json.SerializeObject(request) });
 
 
+
+                    StoredRequestsBal.StoredRequestAdd(requestInfo);
 
                     /*Mandamos la petición*/
                     ClientInfo.Send(RequestMessage);
