@@ -148,9 +148,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         {
             lock (_SolicitudesSat)
             {
-                // Returns the list instance itself, not a copy. The lock covers only the return,
-                // so the caller reads it while other threads may still change it.
-                return _SolicitudesSat;
+                // Returns a copy taken under the lock, so the caller can read it while other
+                // threads change the list.
+                return new List<CLS_SolicitudInfo>(_SolicitudesSat);
             }
         }
 
