@@ -383,11 +383,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
 
                             if (projectInfo == null)
                             {
-                                MessageBox.Show(String.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", stringnumbers));
-                                // Ends the whole process with exit code 0 after the message box,
-                                // so no Response reaches the caller. This overload stops the
-                                // process where the int overload throws.
-                                System.Environment.Exit(0);
+                                // Throws like the int overload, so ExecuteOption reports it as
+                                // an OK-false response.
+                                throw new Exception(String.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", stringnumbers));
                             }
 
                             _projectInfo = new CLS_ProjectInfo();
@@ -461,8 +459,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
                     // against it.
                     if (!SqlHelper.VerifyDatabaseConnection(GLOBAL.CONFIG.SystemConnectionString))
                     {
-                        MessageBox.Show(String.Format("No fue posible contectarse al proyecto especificado: {0}", stringnumbers));
-                        System.Environment.Exit(0);
+                        throw new Exception(String.Format("No fue posible contectarse al proyecto especificado: {0}", stringnumbers));
                     }
                 }
             }
@@ -539,7 +536,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
         {
             try
             {
-                if (ParameterList == null || ParameterList.Count < 3)
+                if (ParameterList == null || ParameterList.Count < 6)
                 {
                     throw new Exception("No se recibieron los parámetros necesarios: ANCM [FechaInicial] [FechaFinal] [Emitidos/Recibidos] [Sobreescribir] [MantenerXML] [Días]");
                 }
@@ -713,7 +710,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
         {
             try
             {
-                if (ParameterList == null || ParameterList.Count < 1)
+                if (ParameterList == null || ParameterList.Count < 2)
                 {
                     throw new Exception("No se recibieron los parámetros necesarios: ANDG [IdSolicitud] [D = DESCARGA, E = EXTRACCION, I = IMPORTACION] [PROJECT_ID]");
                 }
@@ -803,7 +800,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
             {
                 // The stack trace is appended because this message is the only detail the
                 // scheduler receives.
-                throw new Exception("PerformProcesar: " + ex.Message + " | " + ex.StackTrace);
+                throw new Exception("PerformProcesar: " + ex.Message + " - " + ex.StackTrace);
             }
         }
     }
