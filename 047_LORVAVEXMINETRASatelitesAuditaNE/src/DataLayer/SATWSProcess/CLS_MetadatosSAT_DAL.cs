@@ -366,10 +366,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 if (!string.IsNullOrEmpty(HeaderTableName))
                 {
                     // The dates are compared as strings at midnight, e.g. FinalDate 2024-03-31
-                    // becomes '2024-03-31', so records later on the final day are not returned.
+                    // gives an exclusive upper bound of '2024-04-01', so the whole final day is returned.
                     // Rows with a null Monto or a non-positive NUM_DOC are skipped.
-                    DataTable dt = SqlHelper.ExecuteDatatable(string.Format(@"SELECT * FROM {0} WHERE {1}>='{2}' AND {1}<='{3}' AND NUM_DOC>0 AND {4} is not null", HeaderTableName,
-                                                                "FechaEmision", InitialDate.ToString("yyyy-MM-dd"), FinalDate.ToString("yyyy-MM-dd"),
+                    DataTable dt = SqlHelper.ExecuteDatatable(string.Format(@"SELECT * FROM {0} WHERE {1}>='{2}' AND {1}<'{3}' AND NUM_DOC>0 AND {4} is not null", HeaderTableName,
+                                                                "FechaEmision", InitialDate.ToString("yyyy-MM-dd"), FinalDate.AddDays(1).ToString("yyyy-MM-dd"),
                                                                 "Monto"),
                                                             builderconnection);
                     
@@ -404,12 +404,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // like "03/04/2024" can mean different days on different machines.
                 DateTime fe = Convert.ToDateTime(Fecha);
 
-                // The window covers one calendar day and its following midnight: for Fecha
-                // "2024-03-10" it is FechaEmision >= 2024/03/10 and <= 2024/03/11, so a record
-                // stamped exactly at 2024/03/11 00:00 is counted on both days. Soft-deleted rows
-                // with negative NUM_DOC are not excluded here.
-                return SqlHelper.ExecuteDatatable(string.Format(@" select * FROM {0} where {1}= '{3}' and {2} >= '{4}' and FechaEmision <= '{5}'",
-                                                        this.HeaderTableName,
+                // The window covers one calendar day: for Fecha "2024-03-10" it is
+                // FechaEmision >= 2024/03/10 and < 2024/03/11. Soft-deleted rows with negative
+                // NUM_DOC are excluded. The table name is looked up in the database behind Connection.
+                CLS_MAESTRA MaestraDal = new CLS_MAESTRA();
+                MaestraDal.ConnectionString = Connection;
+                string HeaderTableName = MaestraDal.GetHeaderTableName(CLS_MetadatosSAT_DAL.BookName);
+
+                return SqlHelper.ExecuteDatatable(string.Format(@" select * FROM {0} where {1}= '{3}' and {2} >= '{4}' and FechaEmision < '{5}' and NUM_DOC > 0",
+                                                        HeaderTableName,
                                                         "RFCEmisor",
                                                         "FechaEmision",
                                                         EscapeSql(RFCEmisor),
@@ -437,10 +440,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 MaestraDal.ConnectionString = Connection;
                 string HeaderTableName = MaestraDal.GetHeaderTableName(CLS_MetadatosSAT_DAL.BookName);
 
-                // Same one-day window as ConteoMetadatosEmitidos, but the table name is looked up
+                // Same one-day window as ConteoMetadatosEmitidos, and the table name is looked up
                 // in the database behind Connection instead of using the table name cached by the
                 // constructor.
-                return SqlHelper.ExecuteDatatable(string.Format(@" select * FROM {0} where {1}= '{3}' and {2} >= '{4}' and FechaEmision <= '{5}'",
+                return SqlHelper.ExecuteDatatable(string.Format(@" select * FROM {0} where {1}= '{3}' and {2} >= '{4}' and FechaEmision < '{5}' and NUM_DOC > 0",
                                                         HeaderTableName,
                                                         "RfcReceptor",
                                                         "FechaEmision",
