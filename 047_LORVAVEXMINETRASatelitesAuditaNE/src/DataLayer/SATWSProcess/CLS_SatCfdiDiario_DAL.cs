@@ -691,8 +691,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                // The rethrow carries only the stack trace. The original message is lost.
-                throw new Exception(string.Format("Consultar: {0}", ex.StackTrace));
+                // The rethrow carries the original message.
+                throw new Exception(string.Format("Consultar: {0}", ex.Message));
             }
         }
         /// <summary>
@@ -1191,7 +1191,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         // above SAT, is sent down a metadata route even when the totals match.
                         if (item.AnalisisExecutado == Diario.TiposComprobante.Ninguno || item.CantidadEmitidosSAT == 0 || item.CantidadRecibidoSAT == 0 || totalBD > totalXML)
                         {
-                            if (item.CantidadEmitidosSAT == 0 && (item.AnalisisExecutado != Diario.TiposComprobante.Emitidos || item.AnalisisExecutado != Diario.TiposComprobante.Ambos) ||
+                            if (item.CantidadEmitidosSAT == 0 && (item.AnalisisExecutado != Diario.TiposComprobante.Emitidos && item.AnalisisExecutado != Diario.TiposComprobante.Ambos) ||
                                 item.CantidadRecibidoSAT != 0 && item.CantidadEmitidosSAT < item.CantidadEmitidosBD)
                             {
                                 _New["Msj"] = "Metadatos[WS] [E]";
@@ -1254,8 +1254,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         /// <summary>
         /// Builds the same recommendation tables as generarRecomendaciones, then walks the day rows
         /// and the request-status rows together to fill Accion and idsolicitud. The walk assumes
-        /// both tables are sorted by date. It also assumes the status table has at least two rows,
-        /// because rows 0 and 1 are read before any check.
+        /// both tables are sorted by date. Days before the first request's start get no request.
         /// </summary>
         DataSet generarRecomendacioneswithacciones(List<Diario> _Datos,DataTable dtsolicitudinfoestatus)
         {
@@ -1358,17 +1357,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 int i=0;
                 int j=1;
                 int k = 0;
-                // These reads throw when the status table has fewer than two rows. The catch then
-                // rethrows only the message text.
-                DateTime fechaini = Convert.ToDateTime(dtsolicitudinfoestatus.Rows[i]["FechaInicial"]);
-                DateTime fechaini2 = Convert.ToDateTime(dtsolicitudinfoestatus.Rows[j]["FechaInicial"]);
+                // With no status rows, no day receives an action or request id. The last request
+                // has no next start, so its window stays open to the end of the range.
+                DateTime fechaini;
+                DateTime fechaini2;
 
-                if (dtPresentacion.Rows.Count > 0)
+                if (dtPresentacion.Rows.Count > 0 && dtsolicitudinfoestatus.Rows.Count > 0)
                 {
                     do
                     {
                         fechaini = Convert.ToDateTime(dtsolicitudinfoestatus.Rows[i]["FechaInicial"]);
-                        fechaini2 = Convert.ToDateTime(dtsolicitudinfoestatus.Rows[j]["FechaInicial"]);
+                        fechaini2 = j < dtsolicitudinfoestatus.Rows.Count ? Convert.ToDateTime(dtsolicitudinfoestatus.Rows[j]["FechaInicial"]) : DateTime.MaxValue;
 
                         DateTime fechareal = Convert.ToDateTime(dtPresentacion.Rows[k]["Fecha"]);
 
@@ -1389,12 +1388,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
 
                             k++;
                         }
+                        else if (fechareal.Date < fechaini.Date)
+                        {
+                            k++;
+                        }
                         else
                         {
                             // While request i is "Procesando", only j moves forward, so the window
                             // stretches to a later start and i stays current. Otherwise both move
-                            // forward by one. No bound is checked here: once j passes the last
-                            // status row with days still left, the index read throws.
+                            // forward by one. Once j passes the last status row, request i stays
+                            // open for the remaining days.
                             if (dtsolicitudinfoestatus.Rows[i]["actions"].ToString() == "Procesando")
                             {
                                 j++;
@@ -1445,7 +1448,7 @@ CONFIG_CORP.DbMinetraConnectionString, 999);
             }
             catch (Exception ex)
             {
-                throw new Exception("Error: {0}",ex );
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
     }
