@@ -112,7 +112,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     lstCampos.Add(new CLS_FieldValues("FechaInicial", SolicitudInfo.FechaInicial.ToString(), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Fecha));
                     lstCampos.Add(new CLS_FieldValues("FechaFinal", SolicitudInfo.FechaFinal.ToString(), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Fecha));
                     lstCampos.Add(new CLS_FieldValues("RFCSolicitante", SolicitudInfo.RFCSolicitante, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto));
-                    lstCampos.Add(new CLS_FieldValues("RFCEmisor", SolicitudInfo.RFCEmisor, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numero));
+                    lstCampos.Add(new CLS_FieldValues("RFCEmisor", SolicitudInfo.RFCEmisor, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto));
                     lstCampos.Add(new CLS_FieldValues("RFCReceptor", SolicitudInfo.RFCReceptor, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto));
                     lstCampos.Add(new CLS_FieldValues("TipoSolicitud", SolicitudInfo.TipoSolicitud, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto));
                     lstCampos.Add(new CLS_FieldValues("IdSolicitud", SolicitudInfo.IdSolicitud, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto));
@@ -662,16 +662,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         {
             try
             {
-                // The removed request first drops to priority 0, then every request in status 10
-                // or 17 moves up one place. Example: with queued priorities 1, 2 and 3 and the
+                // Every request in status 10 or 17 queued behind the removed request moves up one
+                // place, then the removed request drops to priority 0. Example: with queued priorities 1, 2 and 3 and the
                 // request at 1 removed, the others become 1 and 2. Both updates share one
                 // transaction, so the queue is never left half shifted.
                 SqlHelper.ExecuteNonQuery(
                     String.Empty +
                             String.Format("BEGIN TRY {0}", "\n") +
                             String.Format("  BEGIN TRANSACTION {0}", "\n") +
+                            String.Format("      UPDATE {0} SET {1}={1}-1 WHERE ({2} = {3} OR {2} = {4}) AND {1} > (SELECT {1} FROM {0} WHERE NUM_DOC={5}) {6}", HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", 10, 17, Num_Doc, "\n") +
                             String.Format("      UPDATE {0} SET {1}=0 WHERE NUM_DOC={2} {3}", HeaderTableName, "PrioridadEnCola", Num_Doc, "\n") +
-                            String.Format("      UPDATE {0} SET {1}={1}-1 WHERE {2} = {3} OR {2} = {4} {5}", HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", 10, 17, "\n") +
                             String.Format("  COMMIT TRANSACTION {0}", "\n") +
                             String.Format("END TRY {0}", "\n") +
                             String.Format("BEGIN CATCH {0}", "\n") +
@@ -1057,13 +1057,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // The value is first tried as the request id; only when no row has that
                 // IdSolicitud is it matched against IdSolicitudUsuario. The first row of whichever
                 // branch ran is returned, or null when neither matches.
-                sqlquery.AppendLine("if(select count(NUM_DOC) from "+HeaderTableName+" where IdSolicitud='" + EscaparTexto(idGenerico) + "')>0");
+                sqlquery.AppendLine("if(select count(NUM_DOC) from "+HeaderTableName+" where NUM_DOC>0 AND IdSolicitud='" + EscaparTexto(idGenerico) + "')>0");
                 sqlquery.AppendLine("begin");
-                sqlquery.AppendLine("select * from " + HeaderTableName + " where IdSolicitud='" + EscaparTexto(idGenerico) + "'");
+                sqlquery.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscaparTexto(idGenerico) + "'");
                 sqlquery.AppendLine("end");
                 sqlquery.AppendLine("else");
                 sqlquery.AppendLine("begin");
-                sqlquery.AppendLine("select * from " + HeaderTableName + " where IdSolicitudUsuario='" + EscaparTexto(idGenerico) + "'");
+                sqlquery.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitudUsuario='" + EscaparTexto(idGenerico) + "'");
                 sqlquery.AppendLine("end");
                 dtResultado = SqlHelper.ExecuteDatatable(sqlquery.ToString(), ConnectionString);
                 if (dtResultado != null && dtResultado.Rows.Count > 0)
@@ -1322,7 +1322,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // Excludes status 29 and keeps rows that have a user request id and a parent.
                 // Every returned request is tagged with this database's project code for
                 // multi-company synchronisation.
-                DataTable dtresultado = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} where NUM_DOC>0 AND EstatusAuditaNET!=29 AND (IdSolicitudUsuario IS NOT NULL OR IdSolicitudUsuario != '') AND (Padre IS NOT NULL OR Padre != '')", HeaderTableName), ConnectionString);
+                DataTable dtresultado = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} where NUM_DOC>0 AND EstatusAuditaNET!=29 AND (IdSolicitudUsuario IS NOT NULL AND IdSolicitudUsuario != '') AND (Padre IS NOT NULL AND Padre != '')", HeaderTableName), ConnectionString);
 
                 if (dtresultado.Rows.Count > 0)
                 {
