@@ -156,6 +156,8 @@ namespace CFDLib
                         {
                             throw new Exception(String.Format("Error al Timbrar el Comprobante -> {0}", result.message));
                         }
+                        WriteFile(tempDir, result.XML);
+                        cfd.CFDXML = ReadTextFile(tempDir);
                     }
                 }
                 else if (EnProduccion == true)
@@ -252,7 +254,7 @@ namespace CFDLib
                         if (Configuration.IsProxy)
                         {
                             System.Net.NetworkCredential loginCred = new System.Net.NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                             SuProxy.Credentials = loginCred;
                             SO.Proxy = SuProxy;
                         }
@@ -263,7 +265,7 @@ namespace CFDLib
                         if (Configuration.IsProxy)
                         {
                             System.Net.NetworkCredential loginCred = new System.Net.NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                             SuProxy.Credentials = loginCred;
                             SO.Proxy = SuProxy;
                         }
@@ -272,6 +274,8 @@ namespace CFDLib
 
                     if (CFDReturned != null && !String.IsNullOrEmpty(CFDReturned.Xml))
                         cfd.CFDXML = CFDReturned.Xml;
+                    else if (EnProduccion == true)
+                        throw new Exception("Error al Timbrar el Comprobante -> No se recibio el CFDI timbrado");
                 }
 
                 cfd.TimbreFiscalDigital = Fac.GetTimbreFiscalDigital(cfd.CFDXML);
@@ -576,7 +580,7 @@ namespace CFDLib
                         if (Configuration.IsProxy)
                         {
                             System.Net.NetworkCredential loginCred = new System.Net.NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                             SuProxy.Credentials = loginCred;
                             SO.Proxy = SuProxy;
                         }
@@ -587,7 +591,7 @@ namespace CFDLib
                         if (Configuration.IsProxy)
                         {
                             System.Net.NetworkCredential loginCred = new System.Net.NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
+                            WebProxy SuProxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt32(Configuration.ProxyPort));
                             SuProxy.Credentials = loginCred;
                             SO.Proxy = SuProxy;
                         }
@@ -596,6 +600,8 @@ namespace CFDLib
 
                     if (CFDReturned != null && !String.IsNullOrEmpty(CFDReturned.Xml))
                         cfd.CFDXML = CFDReturned.Xml;
+                    else if (EnProduccion == true)
+                        throw new Exception("Error al Timbrar el Comprobante -> No se recibio el CFDI timbrado");
                 }
 
                 cfd.TimbreFiscalDigital = Fac.GetTimbreFiscalDigital(cfd.CFDXML);
