@@ -1650,8 +1650,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                     "AND NUM_DOC > 0 AND OrigenSAT {3} 'Proveedores' ;";
                 sql = String.Format(sql,
                     tableName,
-                    fhaini.ToString("yyyy-MM-dd H:mm:ss"),
-                    fhafin.ToString("yyyy-MM-dd H:mm:ss"),
+                    fhaini.ToString("yyyy-MM-ddTHH:mm:ss"),
+                    fhafin.ToString("yyyy-MM-ddTHH:mm:ss"),
                     IsReceived == true ? "=" : "<>");
 
                 System.Data.DataTable table = SqlHelper.ExecuteDatatable(sql, GLOBAL.CONFIG.CONN_STRING_BOOK);

@@ -1983,7 +1983,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 // inclusive by day whatever the times are. Received invoices are those with origin
                 // 'Proveedores'. Everything else counts as issued.
                 return SqlHelper.ExecuteDatatable(
-                string.Format("select UUIDSAT from {0} where dateadd(dd, datediff(dd, 0, FechaFacturacionSAT), 0) >= dateadd(dd, datediff(dd, 0, '{1}'), 0) AND dateadd(dd, datediff(dd, 0, FechaFacturacionSAT), 0) <= dateadd(dd, datediff(dd, 0, '{2}'), 0) AND NUM_DOC > 0 AND OrigenSAT {3} 'Proveedores' ;", gMaestraSAT, fhaini.ToString("yyyy-MM-dd H:mm:ss"), fhafin.ToString("yyyy-MM-dd H:mm:ss"), IsReceived ? "=" : "<>"), LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_BOOK);
+                string.Format("select UUIDSAT from {0} where dateadd(dd, datediff(dd, 0, FechaFacturacionSAT), 0) >= dateadd(dd, datediff(dd, 0, '{1}'), 0) AND dateadd(dd, datediff(dd, 0, FechaFacturacionSAT), 0) <= dateadd(dd, datediff(dd, 0, '{2}'), 0) AND NUM_DOC > 0 AND OrigenSAT {3} 'Proveedores' ;", gMaestraSAT, fhaini.ToString("yyyy-MM-ddTHH:mm:ss"), fhafin.ToString("yyyy-MM-ddTHH:mm:ss"), IsReceived ? "=" : "<>"), LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_BOOK);
             }
             catch (Exception ex)
             {
