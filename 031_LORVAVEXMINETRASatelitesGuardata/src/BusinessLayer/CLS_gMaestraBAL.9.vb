@@ -85,8 +85,8 @@ Namespace BusinessLayer
 
         ''' <summary>
         ''' Installs SP_ComprobantesConPagosSAT from the library's resources, but only when it does not
-        ''' already exist. The method always returns Nothing, and any error during creation is silently
-        ''' ignored.
+        ''' already exist. The method always returns Nothing, and any error during creation is rethrown
+        ''' with the method name prefixed.
         ''' </summary>
         Public Function ValidExistProcedures() As Object
             Try
@@ -105,6 +105,7 @@ Namespace BusinessLayer
                     SqlHelper.ExecuteNonQuery(sp, ConnectionString)
                 End If
             Catch ex As System.Exception
+                Throw New System.Exception(String.Format("ValidExistProcedures: {0}", ex.Message), ex)
             End Try
             Return Nothing
         End Function

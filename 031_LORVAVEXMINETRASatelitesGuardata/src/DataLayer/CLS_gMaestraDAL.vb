@@ -410,6 +410,7 @@ Namespace DataLayer
                 QueryNomina.AppendLine(String.Format("SET @PART1=''"))
                 QueryNomina.AppendLine(String.Format("SET @QUERY=''"))
                 QueryNomina.AppendLine(String.Format("DECLARE @RECIBOS NVARCHAR(MAX)"))
+                QueryNomina.AppendLine(String.Format("DECLARE @SUFIJO NVARCHAR(32) = REPLACE(CONVERT(NVARCHAR(36), NEWID()), '-', '')"))
                 QueryNomina.AppendLine(String.Format("--//SE OBTIENEN LOS RECIBOS EN EL RANGO DE FECHAS INDICADO."))
                 QueryNomina.AppendLine(String.Format("SET @RECIBOS = 'SELECT M.{0}", FieldsMaestra.Origen))
                 QueryNomina.AppendLine(String.Format(",M.{0}", FieldsMaestra.Serie))
@@ -453,7 +454,7 @@ Namespace DataLayer
                 QueryNomina.AppendLine(String.Format("       WHEN ''O'' THEN ISNULL(R.{0},0)", FieldsRecibo.OtroPagoImporte))
                 QueryNomina.AppendLine(String.Format("  END) AS {0}", FieldsRecibo.ImporteExento))
                 QueryNomina.AppendLine(String.Format(",ISNULL(R.{0},0) AS {1}", FieldsRecibo.DeduccionImporte, FieldsRecibo.DeduccionImporte))
-                QueryNomina.AppendLine(String.Format("INTO ##RECIBOS_1 "))
+                QueryNomina.AppendLine(String.Format("INTO ##RECIBOS_1_'+@SUFIJO+' "))
                 QueryNomina.AppendLine(String.Format("FROM {0} M ", HeaderTable))
                 QueryNomina.AppendLine(String.Format("        INNER JOIN {0} R ON R.{1} like M.{2} ", HeaderTable_Recibos, FieldsRecibo.ClaveNomina, FieldsMaestra.ClaveNomina))
                 QueryNomina.AppendLine(String.Format("WHERE(M.{0} > 0)", FieldsMaestra.ID))
@@ -463,31 +464,30 @@ Namespace DataLayer
                 QueryNomina.AppendLine(String.Format("AND ISNULL(M.CANCELADOSAT,0) = 0 AND M.RFCRECEPTORSAT IN('+@RFC+')'"))
                 QueryNomina.AppendLine(String.Format("EXEC sp_executesql @RECIBOS, N'@FECHA_I NVARCHAR(MAX), @FECHA_F NVARCHAR(MAX)', @FECHA_I, @FECHA_F"))
                 QueryNomina.AppendLine(String.Format("--//SE OBTIENEN LOS REGISTROS INDIVIDUALES POR RECIBO DE NOMINA."))
-                QueryNomina.AppendLine(String.Format("SELECT DISTINCT {0}, {1}, {2}, {3}, {4}, PERCEPCIONES, DEDUCCIONES, NETO, {5}, {6}, {7}, {8}, {9}, {10}, {11}, {12}, {13}, {14}, {15}, {16}, {17}, {18}", FieldsMaestra.Origen, FieldsMaestra.Serie, FieldsMaestra.Folio, FieldsMaestra.RFCReceptor, FieldsMaestra.RazonSocialReceptor, FieldsMaestra.Moneda, FieldsMaestra.TipoDeCambio, FieldsRecibo.Version, FieldsRecibo.TipoNomina, FieldsRecibo.Series_Folios, FieldsRecibo.TipoRegimen, FieldsRecibo.Departamento, FieldsRecibo.Puesto, FieldsRecibo.NumEmpleado, FieldsRecibo.PeriodicidadPago, FieldsRecibo.FechaPago, FieldsRecibo.FechaInicialPago, FieldsRecibo.FechaFinalPago, FieldsMaestra.uuid))
-                QueryNomina.AppendLine(String.Format("INTO ##RECIBOS_2"))
-                QueryNomina.AppendLine(String.Format("FROM ##RECIBOS_1"))
+                QueryNomina.AppendLine(String.Format("SET @RECIBOS = 'SELECT DISTINCT {0}, {1}, {2}, {3}, {4}, PERCEPCIONES, DEDUCCIONES, NETO, {5}, {6}, {7}, {8}, {9}, {10}, {11}, {12}, {13}, {14}, {15}, {16}, {17}, {18}'", FieldsMaestra.Origen, FieldsMaestra.Serie, FieldsMaestra.Folio, FieldsMaestra.RFCReceptor, FieldsMaestra.RazonSocialReceptor, FieldsMaestra.Moneda, FieldsMaestra.TipoDeCambio, FieldsRecibo.Version, FieldsRecibo.TipoNomina, FieldsRecibo.Series_Folios, FieldsRecibo.TipoRegimen, FieldsRecibo.Departamento, FieldsRecibo.Puesto, FieldsRecibo.NumEmpleado, FieldsRecibo.PeriodicidadPago, FieldsRecibo.FechaPago, FieldsRecibo.FechaInicialPago, FieldsRecibo.FechaFinalPago, FieldsMaestra.uuid))
+                QueryNomina.AppendLine(String.Format("SET @RECIBOS = @RECIBOS + ' INTO ##RECIBOS_2_'+@SUFIJO+' FROM ##RECIBOS_1_'+@SUFIJO"))
+                QueryNomina.AppendLine(String.Format("EXEC (@RECIBOS)"))
                 QueryNomina.AppendLine(String.Format("--//LOOP PARA AGREGAR COLUMNAS POR CADA CONCEPTO A TABLA TEMPORAL"))
-                QueryNomina.AppendLine(String.Format("DECLARE #CURSOR_1 CURSOR LOCAL "))
-                QueryNomina.AppendLine(String.Format("FOR SELECT DISTINCT CLAVECONCEPTO, {0}  ", FieldsRecibo.Concepto))
-                QueryNomina.AppendLine(String.Format("    FROM ##RECIBOS_1 "))
-                QueryNomina.AppendLine(String.Format("OPEN #CURSOR_1 "))
-                QueryNomina.AppendLine(String.Format("FETCH #CURSOR_1 INTO @CLAVECONCEPTO, @CONCEPTO"))
+                QueryNomina.AppendLine(String.Format("DECLARE @CURSOR_1 CURSOR"))
+                QueryNomina.AppendLine(String.Format("SET @RECIBOS = 'SET @CURSOR_1 = CURSOR LOCAL FOR SELECT DISTINCT CLAVECONCEPTO, {0} FROM ##RECIBOS_1_'+@SUFIJO+'; OPEN @CURSOR_1'", FieldsRecibo.Concepto))
+                QueryNomina.AppendLine(String.Format("EXEC sp_executesql @RECIBOS, N'@CURSOR_1 CURSOR OUTPUT', @CURSOR_1 OUTPUT"))
+                QueryNomina.AppendLine(String.Format("FETCH @CURSOR_1 INTO @CLAVECONCEPTO, @CONCEPTO"))
                 QueryNomina.AppendLine(String.Format("WHILE @@FETCH_STATUS=0"))
                 QueryNomina.AppendLine(String.Format("BEGIN"))
                 QueryNomina.AppendLine(String.Format("    IF ISNULL(@CLAVECONCEPTO,'')<>'' AND ISNULL(@CONCEPTO,'')<>''"))
                 QueryNomina.AppendLine(String.Format("        SET @PART1 = @PART1 + CHAR(13) + N',SUM(CASE WHEN R1.CLAVECONCEPTO = '''+@CLAVECONCEPTO+''' AND R1.{0} = '''+@CONCEPTO+''' THEN (R1.{1}+R1.{2}+R1.{3}) ELSE 0 END) AS ['+@CLAVECONCEPTO+'-'+@CONCEPTO+']'", FieldsRecibo.Concepto, FieldsRecibo.ImporteGravado, FieldsRecibo.ImporteExento, FieldsRecibo.DeduccionImporte))
-                QueryNomina.AppendLine(String.Format("    FETCH #CURSOR_1 INTO @CLAVECONCEPTO, @CONCEPTO "))
+                QueryNomina.AppendLine(String.Format("    FETCH @CURSOR_1 INTO @CLAVECONCEPTO, @CONCEPTO "))
                 QueryNomina.AppendLine(String.Format("END "))
                 QueryNomina.AppendLine(String.Format("SET @QUERY = @QUERY + 'SELECT R2.{0}, R2.{1}, R2.{2}, R2.{3}, R2.{4}, R2.{5}, R2.{6}, R2.{7}, R2.{8}, R2.{9}, R2.{10}, R2.{11}, R2.{12}, R2.{13}, R2.{14}, R2.{15}, R2.{16}, R2.{17}, R2.{18}, R2.{19}, R2.{20} '", FieldsMaestra.Origen, FieldsMaestra.Serie, FieldsMaestra.Folio, FieldsMaestra.RFCReceptor, FieldsMaestra.RazonSocialReceptor, "PERCEPCIONES", "DEDUCCIONES", "NETO", FieldsMaestra.Moneda, FieldsMaestra.TipoDeCambio, FieldsRecibo.Version, FieldsRecibo.TipoNomina, FieldsRecibo.Series_Folios, FieldsRecibo.TipoRegimen, FieldsRecibo.Departamento, FieldsRecibo.Puesto, FieldsRecibo.NumEmpleado, FieldsRecibo.PeriodicidadPago, FieldsRecibo.FechaPago, FieldsRecibo.FechaInicialPago, FieldsRecibo.FechaFinalPago))
                 QueryNomina.AppendLine(String.Format("SET @QUERY = @QUERY + @PART1 + CHAR(13)"))
-                QueryNomina.AppendLine(String.Format("SET @QUERY = @QUERY + 'FROM ##RECIBOS_2 R2 INNER JOIN ##RECIBOS_1 R1 ON R2.{0}=R1.{0} ' +CHAR(13)", FieldsMaestra.uuid))
+                QueryNomina.AppendLine(String.Format("SET @QUERY = @QUERY + 'FROM ##RECIBOS_2_'+@SUFIJO+' R2 INNER JOIN ##RECIBOS_1_'+@SUFIJO+' R1 ON R2.{0}=R1.{0} ' +CHAR(13)", FieldsMaestra.uuid))
                 QueryNomina.AppendLine(String.Format("SET @QUERY = @QUERY + 'GROUP BY R2.{0}, R2.{1}, R2.{2}, R2.{3}, R2.{4}, R2.{5}, R2.{6}, R2.{7}, R2.{8}, R2.{9}, R2.{10}, R2.{11}, R2.{12}, R2.{13}, R2.{14}, R2.{15}, R2.{16}, R2.{17}, R2.{18}, R2.{19}, R2.{20} '", FieldsMaestra.Origen, FieldsMaestra.Serie, FieldsMaestra.Folio, FieldsMaestra.RFCReceptor, FieldsMaestra.RazonSocialReceptor, "PERCEPCIONES", "DEDUCCIONES", "NETO", FieldsMaestra.Moneda, FieldsMaestra.TipoDeCambio, FieldsRecibo.Version, FieldsRecibo.TipoNomina, FieldsRecibo.Series_Folios, FieldsRecibo.TipoRegimen, FieldsRecibo.Departamento, FieldsRecibo.Puesto, FieldsRecibo.NumEmpleado, FieldsRecibo.PeriodicidadPago, FieldsRecibo.FechaPago, FieldsRecibo.FechaInicialPago, FieldsRecibo.FechaFinalPago))
                 QueryNomina.AppendLine(String.Format("PRINT @QUERY"))
                 QueryNomina.AppendLine(String.Format("--//SE OBTIENE RESULTADO DE NOMINA EN FORMATO TABLA"))
                 QueryNomina.AppendLine(String.Format("EXEC (@QUERY)"))
                 QueryNomina.AppendLine(String.Format("--SE ELIMINAN LAS TABLAS TEMPORALES"))
-                QueryNomina.AppendLine(String.Format("DROP TABLE ##RECIBOS_1"))
-                QueryNomina.AppendLine(String.Format("DROP TABLE ##RECIBOS_2"))
+                QueryNomina.AppendLine(String.Format("SET @RECIBOS = 'DROP TABLE ##RECIBOS_1_'+@SUFIJO+' DROP TABLE ##RECIBOS_2_'+@SUFIJO"))
+                QueryNomina.AppendLine(String.Format("EXEC (@RECIBOS)"))
                 #End Region
                 Query = QueryNomina.ToString()
                 Return Query
@@ -537,7 +537,7 @@ Namespace DataLayer
                 QueryNomina.AppendLine(String.Format(",M.{0} AS NETO", FieldsMaestra.Total))
                 QueryNomina.AppendLine(String.Format(",M.{0}", FieldsMaestra.Moneda))
                 QueryNomina.AppendLine(String.Format(",M.{0}", FieldsMaestra.TipoDeCambio))
-                QueryNomina.AppendLine(String.Format("INTO ##RECIBOS_1 "))
+                QueryNomina.AppendLine(String.Format("INTO #RECIBOS_1 "))
                 QueryNomina.AppendLine(String.Format("FROM {0} M ", HeaderTable))
                 QueryNomina.AppendLine(String.Format("WHERE(M.{0} > 0)", FieldsMaestra.ID))
                 QueryNomina.AppendLine(String.Format("       AND M.{0} = 'RECIBOS DE NÓMINA'", FieldsMaestra.Origen))
@@ -546,15 +546,15 @@ Namespace DataLayer
                 QueryNomina.AppendLine(String.Format("--//SE OBTIENEN LOS REGISTROS INDIVIDUALES POR RECIBO DE NOMINA."))
                 QueryNomina.AppendLine(String.Format("SELECT DISTINCT {0}, {1}, {2}, {3}, {4}, PERCEPCIONES, DEDUCCIONES, NETO, {5}, {6}",
                                                                         FieldsMaestra.Origen, FieldsMaestra.Serie, FieldsMaestra.Folio, FieldsMaestra.RFCReceptor, FieldsMaestra.RazonSocialReceptor, FieldsMaestra.Moneda, FieldsMaestra.TipoDeCambio))
-                QueryNomina.AppendLine(String.Format("INTO ##RECIBOS_2"))
-                QueryNomina.AppendLine(String.Format("FROM ##RECIBOS_1"))
+                QueryNomina.AppendLine(String.Format("INTO #RECIBOS_2"))
+                QueryNomina.AppendLine(String.Format("FROM #RECIBOS_1"))
 
                 QueryNomina.AppendLine(String.Format("--//SE OBTIENE RESULTADO DE NOMINA EN FORMATO TABLA"))
-                QueryNomina.AppendLine(String.Format("select ORIGENSAT, SERIESAT, FOLIOSAT, RFCRECEPTORSAT, RAZONSOCIALRECEPTORSAT, PERCEPCIONES, DEDUCCIONES, NETO, MONEDASAT, TIPOCAMBIOSAT from ##RECIBOS_2  "))
+                QueryNomina.AppendLine(String.Format("select ORIGENSAT, SERIESAT, FOLIOSAT, RFCRECEPTORSAT, RAZONSOCIALRECEPTORSAT, PERCEPCIONES, DEDUCCIONES, NETO, MONEDASAT, TIPOCAMBIOSAT from #RECIBOS_2  "))
                 QueryNomina.AppendLine(String.Format("order by ORIGENSAT, SERIESAT, FOLIOSAT, RFCRECEPTORSAT, RAZONSOCIALRECEPTORSAT, PERCEPCIONES, DEDUCCIONES, NETO, MONEDASAT, TIPOCAMBIOSAT "))
                 QueryNomina.AppendLine(String.Format("--SE ELIMINAN LAS TABLAS TEMPORALES"))
-                QueryNomina.AppendLine(String.Format("DROP TABLE ##RECIBOS_1"))
-                QueryNomina.AppendLine(String.Format("DROP TABLE ##RECIBOS_2"))
+                QueryNomina.AppendLine(String.Format("DROP TABLE #RECIBOS_1"))
+                QueryNomina.AppendLine(String.Format("DROP TABLE #RECIBOS_2"))
                 #End Region
                 Query = QueryNomina.ToString()
                 Return Query
@@ -622,9 +622,9 @@ Namespace DataLayer
                     filtroAdicional = String.Format(" AND (({0}) or ({1}))", filtroAdicionalQueryP, filtroAdicionalQuery)
 
                     ' Despite its name, this holds the day filter. DATEDIFF(DAY, ...) = 0 matches
-                    ' any time on that calendar day. The date is sent as MM-dd-yyyy, so 5 March
-                    ' 2024 becomes '03-05-2024'.
-                    filtroAdicionalTipoComprobante = String.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("MM-dd-yyyy"))
+                    ' any time on that calendar day. The date is sent as yyyyMMdd, so 5 March
+                    ' 2024 becomes '20240305'.
+                    filtroAdicionalTipoComprobante = String.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
 
                     ' An RFC filter applies only when exactly one of the two RFCs is given. If
                     ' both or neither are given, no RFC restriction is added. The value is
@@ -658,7 +658,7 @@ Namespace DataLayer
                     sbsQuery.AppendLine(String.Format("FROM {0} Maestra ", HeaderTableName))
 
                     sbsQuery.AppendLine(String.Format("LEFT JOIN Aud_ImpuestosRetenciones IR ON IR.IdComprobante = Maestra.NUM_DOC "))
-                    sbsQuery.AppendLine(String.Format("LEFT JOIN Aud_ImpuestosTraslados IT ON IT.IdComprobante = Maestra.NUM_DOC "))
+                    sbsQuery.AppendLine(String.Format("LEFT JOIN (SELECT DISTINCT IdComprobante FROM Aud_ImpuestosTraslados) IT ON IT.IdComprobante = Maestra.NUM_DOC "))
 
                     ' Origen is wrapped in quotes and then re-split by QuoteSqlList, so "Clientes"
                     ' and "'Clientes','Proveedores'" both produce a valid IN list. TipoComprobante
@@ -741,7 +741,7 @@ Namespace DataLayer
                     End If
                     filtroAdicional = String.Format(" AND (({0}) or ({1}))", filtroAdicionalQueryP, filtroAdicionalQuery)
 
-                    filtroAdicionalTipoComprobante = String.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("MM-dd-yyyy"))
+                    filtroAdicionalTipoComprobante = String.Format(" AND DATEDIFF(DAY, {0}, '{1}') = 0", FieldName.FechaFacturacion, specificDay.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
 
                     If (String.IsNullOrWhiteSpace(RFCReceptorC)  AndAlso  Not String.IsNullOrWhiteSpace(RFCEmisorP)) Then filtroAdicionalRFC = String.Format(" AND {0} = '{1}'", FieldName.RFCEmisor, EscapeSqlLiteral(RFCEmisorP.ToUpper()))
 
@@ -897,8 +897,7 @@ Namespace DataLayer
         ''' </summary>
         Public Function Comprobantes_Sat_Paginado(Numero_pagina As String, TamañoPagina As String, Count As Integer, Fecha_inicial As Date, fecha_final As Date, origen As String) As DataTable
             Try
-                Dim Conn As SqlConnection = New SqlConnection(CONFIG.SystemConnectionString)
-                Dim Com As SqlCommand = New SqlCommand("Csp_Comprobantes_Sat_Paginado", Conn)
+                Using Conn As SqlConnection = New SqlConnection(CONFIG.SystemConnectionString), Com As SqlCommand = New SqlCommand("Csp_Comprobantes_Sat_Paginado", Conn)
                 Dim Ds As DataSet = New DataSet()
 
 
@@ -919,13 +918,14 @@ Namespace DataLayer
                 Com.Parameters.AddWithValue("@fhaini", Fecha_inicial.ToString("MM-dd-yyyy"))
                  Com.Parameters.AddWithValue("@fhafin", fecha_final.ToString("MM-dd-yyyy"))
                 Com.Parameters.AddWithValue("@Origen", origen)
-                Dim Da As SqlDataAdapter = New SqlDataAdapter(Com)
-                Da.Fill(Ds)
-                ' Close is skipped if Fill throws; the connection is then left to the pool's
-                ' finalizer.
+                Using Da As SqlDataAdapter = New SqlDataAdapter(Com)
+                    Da.Fill(Ds)
+                End Using
+                ' If Fill throws, the Using blocks still release the connection and command.
                 Conn.Close()
 
                 If (Ds  IsNot Nothing)  AndAlso  (Ds.Tables.Count > 0) Then return Ds.Tables(0)
+                End Using
 
 
 
