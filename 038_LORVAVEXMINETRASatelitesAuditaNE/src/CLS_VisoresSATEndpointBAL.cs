@@ -257,7 +257,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                             });
                         // Ejercicio is always sent as 0 here, so the general viewer returns every
                         // year. CreateOrUpdateDataVisorGeneralBook filters the years afterwards.
-                        HideWebBrowser.Navigate("https://ptscvisorcfdi.clouda.sat.gob.mx/Bridge/ConsultaIngreso/?rfc=" + RFC + "&ejercicio=" + 0);
+                        HideWebBrowser.Navigate("https://ptscvisorcfdi.clouda.sat.gob.mx/Bridge/ConsultaIngreso/?rfc=" + Uri.EscapeDataString(RFC) + "&ejercicio=" + 0);
                         break;
                     case Steps.LogOut:
                         if (callback != null)
@@ -286,7 +286,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             CLS_Funciones globalFunctions = new CLS_Funciones();
             // Passing a body makes the browser send a POST. The single "@" is only there so a body
             // exists; the JSON content type goes with it.
-            HideWebBrowser.Navigate(Endpoints.RFCAmpliado + globalFunctions.ComputeMD5(RFC) + "|" + RFC,
+            HideWebBrowser.Navigate(Endpoints.RFCAmpliado + globalFunctions.ComputeMD5(RFC) + "|" + Uri.EscapeDataString(RFC),
               "",
               System.Text.Encoding.UTF8.GetBytes("@"),
               "Content-Type: application/json; charset=utf-8\r\n");
@@ -696,6 +696,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         }
                     }
                 }
+                if (RulesGlobal.Count() == 0)
+                {
+                    MensajeError = "El ejercicio " + (Ejercicio == 0 ? "Todos" : Ejercicio.ToString()) + " no contiene filtros" +
+                        " aplicables para ser consultado en el visor";
+                    throw new Exception(MensajeError);
+                }
                 // The cursor starts at the count and is decremented before use, so the first query
                 // goes for the last rule and the last query for index 0.
                 IndexRulesGlobal = RulesGlobal.Count();
@@ -1061,9 +1067,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                     List<CLS_EjercicioEinfo> Ejercicios = new List<CLS_EjercicioEinfo>();
                     foreach (var Ingreso in JsonData.ingresos)
                     {
-                        // With a specific Ejercicio, the first entry that lacks that year ends the
-                        // whole loop, so later entries are not read either.
-                        if (Ingreso.setEjercicio.FindAll(x => x.ejercicio == Ejercicio.ToString()).Count == 0 && Ejercicio > 0) break;
+                        // With a specific Ejercicio, an entry that lacks that year is skipped and
+                        // later entries are still read.
+                        if (Ingreso.setEjercicio.FindAll(x => x.ejercicio == Ejercicio.ToString()).Count == 0 && Ejercicio > 0) continue;
                         Ejercicios = Ingreso.setEjercicio;
                         if (Ejercicio > 0) Ejercicios = Ingreso.setEjercicio.FindAll(x => x.ejercicio == Ejercicio.ToString());
                         // Called once per entry. The cutoff date of the last entry processed is
@@ -1236,11 +1242,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         {
             DownloadCerKey(FielConfig);
             Wait(1);
-            HideWebBrowser.Navigate(Links.LogOut);
-            // Gives the logout navigation time to start before the step changes. Wait is assumed
-            // to keep the message loop running, so the page can still load meanwhile.
-            Wait(3);
+            // The step is set before navigating, so a logout page that loads during the wait
+            // already finds the LogOut step.
             CurrentStep = Steps.LogOut;
+            HideWebBrowser.Navigate(Links.LogOut);
+            // Gives the logout navigation time to start. Wait is assumed to keep the message
+            // loop running, so the page can still load meanwhile.
+            Wait(3);
         }
     }
 }

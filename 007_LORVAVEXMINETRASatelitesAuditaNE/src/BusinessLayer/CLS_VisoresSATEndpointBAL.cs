@@ -246,7 +246,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         {
             // Passing post data makes this a POST. The request string is the MD5 of the RFC, then
             // a pipe, then the RFC itself.
-            HideWebBrowser.Navigate(Endpoints.RFCAmpliado + new CLS_Funciones().ComputeMD5(RFC) + "|" + RFC, "", Encoding.UTF8.GetBytes("@"), "Content-Type: application/json; charset=utf-8\r\n");
+            HideWebBrowser.Navigate(Endpoints.RFCAmpliado + new CLS_Funciones().ComputeMD5(RFC) + "|" + Uri.EscapeDataString(RFC), "", Encoding.UTF8.GetBytes("@"), "Content-Type: application/json; charset=utf-8\r\n");
         }
 
         public void AddResponseRFCAmpliadoToCollection()

@@ -272,7 +272,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                             MssgDet = $"Consultando Visor General",
                             MssgGral = "Por favor espere..."
                         });
-                        HideWebBrowser.Navigate($"https://ptscvisorcfdi.clouda.sat.gob.mx/Bridge/ConsultaIngreso/?rfc={RFC}&ejercicio=0");
+                        HideWebBrowser.Navigate($"https://ptscvisorcfdi.clouda.sat.gob.mx/Bridge/ConsultaIngreso/?rfc={Uri.EscapeDataString(RFC)}&ejercicio=0");
                         break;
                     case Steps.LogOut:
                         callback?.FireEvent(new CLS_BackgroundResponseInfo()
@@ -302,7 +302,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         {
             string Size = new CLS_Funciones().ComputeMD5(RFC);
             byte[] formData = System.Text.Encoding.UTF8.GetBytes("@");  
-            HideWebBrowser.Navigate($"{Endpoints.RFCAmpliado}{Size}|{RFC}", "", formData, "Content-Type: application/json; charset=utf-8" + "\r\n"); 
+            HideWebBrowser.Navigate($"{Endpoints.RFCAmpliado}{Size}|{Uri.EscapeDataString(RFC)}", "", formData, "Content-Type: application/json; charset=utf-8" + "\r\n"); 
         }                
       
         /// <summary>
@@ -875,9 +875,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         {
             DownloadCerKey(FielConfig);
             Wait(1);
+            CurrentStep = Steps.LogOut;
             HideWebBrowser.Navigate(Links.LogOut);
             Wait(3);
-            CurrentStep = Steps.LogOut;
         }
     }
 }
