@@ -11,8 +11,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         /// Removes one document's rows from the dataset in stages. LevelOfRemove is a cumulative
         /// threshold for most stages: 1 selects gMaestra, 2 adds CFDI relations, 3 and 4 add
         /// voucher header and detail, 5 taxes, 6 addenda, 7 grocery vouchers, 8 foreign trade, 9
-        /// fuel statements, and 12 or more adds third-party rows. Levels 10 and 11 match exactly,
-        /// so a level of 12 runs stages 1 to 9 and 12 but skips both of them.
+        /// fuel statements, 10 or more the payments' documents, 11 or more their receipts too, and
+        /// 12 or more adds third-party rows.
         /// </summary>
         private void RemoveRowTablesBulk(int IdgMaestra, int IdComprobante = 0, int LevelOfRemove = 0, bool remove = false) {
             try {
@@ -185,7 +185,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 #endregion
 
                 #region Eighth THU
-                if (LevelOfRemove == 10) {
+                if (LevelOfRemove >= 10) {
                     // Matches every master whose UUID contains the captured UUID, so the master
                     // itself is included. The NUM_DOC values are copied into a list first because
                     // the recursion removes these gMaestra rows.
@@ -241,11 +241,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                     data.Tables["ComplementosPagosPago"].Rows.Remove(Row1);
                                 }
                             }
-                            // The recursive call always receives 9, because LevelOfRemove is 10
-                            // here. That sweeps the master row, relations, voucher rows, taxes,
-                            // addenda, vouchers, trade and fuel rows for each matching master,
-                            // with remove forced on.
-                            RemoveRowTablesBulk(Row, selectedRowsENC != null && selectedRowsENC.Length > 0 ? Convert.ToInt32(selectedRowsENC[0]["NUM_DOC"]) : 0, LevelOfRemove == 11 ? 9 : LevelOfRemove - 1, true);
+                            // From level 11 up the master's receipts go too, before its voucher
+                            // header is removed below.
+                            if (LevelOfRemove >= 11 && selectedRowsENC != null && selectedRowsENC.Length > 0) {
+                                foreach (DataRow Row1 in data.Tables["gRecibos"].Select(string.Format("{0} = {1}", "ComprobanteId", selectedRowsENC[0]["NUM_DOC"]))) {
+                                    data.Tables["gRecibos"].Rows.Remove(Row1);
+                                }
+                            }
+                            // The recursive call always receives 9. That sweeps the master row,
+                            // relations, voucher rows, taxes, addenda, vouchers, trade and fuel
+                            // rows for each matching master, with remove forced on.
+                            RemoveRowTablesBulk(Row, selectedRowsENC != null && selectedRowsENC.Length > 0 ? Convert.ToInt32(selectedRowsENC[0]["NUM_DOC"]) : 0, 9, true);
                         }
                     }
                 }

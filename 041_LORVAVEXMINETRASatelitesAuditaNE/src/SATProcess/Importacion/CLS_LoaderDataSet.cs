@@ -108,8 +108,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 LoadImpuestoLocales(cfdi33.Complemento.Any,num_doc);
                 // The level goes from 11 straight to 13. A failure while registering clients,
                 // suppliers and so on makes the cleanup remove the local-tax rows and the
-                // ACuentaTerceros rows too. Levels 10 and 11 are skipped at 13 because they match
-                // only by equality.
+                // ACuentaTerceros rows too, besides the payment and receipt rows.
                 Nivel = 13;
 
                 // Takes the origin from the last gMaestra row. This relies on the row written by
@@ -173,7 +172,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
         {
             // Removes the rows of one loaded document, level by level. Each level matches a Nivel
             // step of Load_gMaestra_33All. Most blocks run for any level at or above theirs.
-            // Levels 10 and 11 run only on an exact match. Levels 3 and 4, and the gMaestra row
+            // From level 10 up the payments' documents go, with their receipts from level 11 up.
+            // Levels 3 and 4, and the gMaestra row
             // itself, go only when remove is true. A level of 0 removes nothing.
             try
             {
@@ -397,7 +397,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     #endregion
                 }
 
-                if (LevelOfRemove == 10)
+                if (LevelOfRemove >= 10)
                 {
                     #region Complemento pago
 
@@ -488,8 +488,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                                 }
                             }
 
+                            // From level 11 up the document's receipts go too; the recursive call
+                            // below removes its master and voucher rows.
+                            if (LevelOfRemove >= 11 && drgCompEncb != null && drgCompEncb.Length > 0)
+                            {
+                                foreach (var Recibos in data.Tables["gRecibos"].Select(string.Format("{0} = {1}", "ComprobanteId", drgCompEncb[0]["NUM_DOC"])))
+                                {
+                                    data.Tables["gRecibos"].Rows.Remove(Recibos);
+                                }
+                            }
+
                             //Ingresa la funcion recursivamente.
-                            RemoveRowTablesBulk(NUM_DOC, drgCompEncb != null && drgCompEncb.Length > 0 ? Convert.ToInt32(drgCompEncb[0]["NUM_DOC"]) : 0, LevelOfRemove == 11 || LevelOfRemove == 10 ? 9 : LevelOfRemove - 1, true);
+                            RemoveRowTablesBulk(NUM_DOC, drgCompEncb != null && drgCompEncb.Length > 0 ? Convert.ToInt32(drgCompEncb[0]["NUM_DOC"]) : 0, 9, true);
                         }
                     }
                     #endregion
@@ -896,9 +906,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 }
 
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                throw new Exception("Load_EstadoDeCuentaCombustible_33_40: " + ex.Message);
             }
 
         }
