@@ -425,9 +425,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // These substitutions run in order on the same string. Each one sees the result of
                 // the one before it, so reordering them changes the final procedure and data
                 // source names.
-                info.XMLContent = GetDecryptData(dashResource)
-                    .Replace("PagosERPvsAuditaNET", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper())
-                    .Replace("PAGOSERPVSAUDITANET", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper())
+                info.XMLContent = Regex.Replace(GetDecryptData(dashResource).Replace("PagosERPvsAuditaNET", "PAGOSERPVSAUDITANET"),
+                    "(?<!RPT_AN_)PAGOSERPVSAUDITANET", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper())
                     .Replace("SQL Data Source 1", "RPT_AN_PAGOSERPVSAUDITANET".ToUpper());
                 info.DashboardType = CLS_DashboardInfo.eDashboardType.External;
                 info.UpdateByChk = true;
