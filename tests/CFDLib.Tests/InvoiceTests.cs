@@ -178,6 +178,50 @@ namespace CFDLib.Tests
         }
 
         [Fact]
+        public void Cfdi33WithoutComplementoKeepsItsPaymentConditions()
+        {
+            TestCertificate csd = new TestCertificate(2048, Number, DateTime.Now.AddYears(1));
+            CertificateInfo info;
+            string keyFile = csd.Import(out info);
+            Comprobante comprobante = Comprobante33(DateTime.Now.AddMinutes(-1));
+            comprobante.CondicionesDePago = "CONTADO";
+
+            CfdEntity cfd = new CFD33().GeneraFacturaEx(Certificado(info), new FoliosEntity { Serie = "A", NextFolio = 15 }, comprobante,
+                keyFile, null, new ConfiguracionEntity { SellarComprobante = true, CantidadDecimalesEnCFD = 2 }, true);
+
+            XmlDocument xml = new XmlDocument();
+            xml.Load(new MemoryStream(cfd.Xml));
+            Assert.Equal("CONTADO", xml.DocumentElement.GetAttribute("CondicionesDePago"));
+        }
+
+        [Fact]
+        public void Cfdi33WithWithholdingsAndAnEmptyTransfersBlockIsSealed()
+        {
+            TestCertificate csd = new TestCertificate(2048, Number, DateTime.Now.AddYears(1));
+            CertificateInfo info;
+            string keyFile = csd.Import(out info);
+            Comprobante comprobante = Comprobante33(DateTime.Now.AddMinutes(-1));
+            comprobante.Impuestos = new Impuestos
+            {
+                TotalImpuestosRetenidos = 10m,
+                Retenciones = new Retenciones { Retencion = new List<Retencion> { new Retencion { Impuesto = "001", Importe = 10m } } },
+                Traslados = new Traslados()
+            };
+
+            CfdEntity cfd = new CFD33().GeneraFacturaEx(Certificado(info), new FoliosEntity { Serie = "A", NextFolio = 15 }, comprobante,
+                keyFile, null, new ConfiguracionEntity { SellarComprobante = true, CantidadDecimalesEnCFD = 2 }, true);
+
+            Assert.True(SealVerifies(csd, cfd.CadenaOriginal, cfd.Sello, new SHA256CryptoServiceProvider()));
+            XmlDocument xml = new XmlDocument();
+            xml.Load(new MemoryStream(cfd.Xml));
+            XmlNamespaceManager ns = new XmlNamespaceManager(xml.NameTable);
+            ns.AddNamespace("cfdi", "http://www.sat.gob.mx/cfd/3");
+            XmlElement impuestos = (XmlElement)xml.DocumentElement.SelectSingleNode("cfdi:Impuestos", ns);
+            Assert.Equal("10.00", impuestos.GetAttribute("TotalImpuestosRetenidos"));
+            Assert.Equal("001", ((XmlElement)impuestos.SelectSingleNode("cfdi:Retenciones/cfdi:Retencion", ns)).GetAttribute("Impuesto"));
+        }
+
+        [Fact]
         public void Cfd22IsBuiltAndSealedWithSha1()
         {
             TestCertificate csd = new TestCertificate(1024, Number, DateTime.Now.AddYears(1));
@@ -198,6 +242,76 @@ namespace CFDLib.Tests
             Assert.Equal("http://www.sat.gob.mx/cfd/2", xml.DocumentElement.NamespaceURI);
             Assert.Equal(cfd.Sello, xml.DocumentElement.GetAttribute("sello"));
             Assert.Equal(Number, xml.DocumentElement.GetAttribute("noCertificado"));
+        }
+
+        [Fact]
+        public void Cfd22BuiltByGeneraFacturaIsSealedWithSha1()
+        {
+            TestCertificate csd = new TestCertificate(1024, Number, DateTime.Now.AddYears(1));
+            CertificateInfo info;
+            string keyFile = csd.Import(out info);
+            ComprobanteEntity comprobante = Comprobante("2.2", DateTime.Now);
+            comprobante.Serie = "A";
+            comprobante.Folio = 15;
+            comprobante.NoAprobacion = 12345;
+            comprobante.AnoAprobacion = 2012;
+            comprobante.NoCertificado = info.SerialNumber;
+            comprobante.Certificado = info.Data;
+
+            CfdEntity cfd = new CFD().GeneraFactura(comprobante, keyFile, null, new ConfiguracionEntity());
+
+            Assert.StartsWith("||2.2|A|15|", cfd.CadenaOriginal);
+            Assert.True(SealVerifies(csd, cfd.CadenaOriginal, cfd.Sello, new SHA1CryptoServiceProvider()));
+        }
+
+        [Fact]
+        public void Cfdi32PayrollWritesOneSubContratacionPerEntry()
+        {
+            ComprobanteEntity comprobante = Comprobante("3.2", DateTime.Now);
+            Entities.Complementos.Nomina12.NominaEntity nomina = new Entities.Complementos.Nomina12.NominaEntity
+            {
+                TipoNomina = "O", FechaPago = new DateTime(2020, 1, 15), FechaInicialPago = new DateTime(2020, 1, 1), FechaFinalPago = new DateTime(2020, 1, 15), NumDiasPagados = 15,
+                Receptor = new Entities.Complementos.Nomina12.ReceptorEntity
+                {
+                    Curp = "XEXX010101HNEXXXA4", FechaInicioRelLaboral = new DateTime(2015, 1, 1), Antigüedad = "P264W", TipoContrato = "01", TipoRegimen = "02",
+                    NumEmpleado = "7", PeriodicidadPago = "04", ClaveEntFed = "DIF",
+                    SubContrataciones = new List<Entities.Complementos.Nomina12.SubContratacionEntity>
+                    {
+                        new Entities.Complementos.Nomina12.SubContratacionEntity { RfcLabora = "AAA010101AAA", PorcentajeTiempo = 60 },
+                        new Entities.Complementos.Nomina12.SubContratacionEntity { RfcLabora = "BBB010101BBB", PorcentajeTiempo = 40 }
+                    }
+                }
+            };
+            comprobante.Complemento = new ComplementoEntity { NominaEntity12 = new List<Entities.Complementos.Nomina12.NominaEntity> { nomina } };
+
+            byte[] written = new CFD3().GeneraArchivoXml(comprobante, 2, new ConfiguracionEntity());
+
+            XmlDocument xml = new XmlDocument();
+            xml.LoadXml(Encoding.UTF8.GetString(written).TrimStart('\uFEFF'));
+            XmlNodeList subContrataciones = xml.GetElementsByTagName("SubContratacion", "http://www.sat.gob.mx/nomina12");
+            Assert.Equal(2, subContrataciones.Count);
+            Assert.Equal("BBB010101BBB", ((XmlElement)subContrataciones[1]).GetAttribute("RfcLaboral"));
+        }
+
+        [Fact]
+        public void Cfdi32UsedVehicleWithCustomsNumberIsNamespaceWellFormed()
+        {
+            ComprobanteEntity comprobante = Comprobante("3.2", DateTime.Now);
+            comprobante.Complemento = new ComplementoEntity
+            {
+                VehiculoUsado = new Entities.Complementos.VehiculoUsadoEntity
+                {
+                    MontoAdquisicion = 90000, MontoEnajenacion = 100, ClaveVehicular = "0010101", Marca = "MARCA", Tipo = "SEDAN", Modelo = "2015", Valor = 90000,
+                    AduanaNumero = "1234567", AduanaFecha = new DateTime(2015, 3, 1), Aduana = "NUEVO LAREDO"
+                }
+            };
+
+            byte[] written = new CFD3().GeneraArchivoXml(comprobante, 2, new ConfiguracionEntity());
+
+            XmlDocument xml = new XmlDocument();
+            xml.LoadXml(Encoding.UTF8.GetString(written).TrimStart('\uFEFF'));
+            XmlElement registro = (XmlElement)xml.GetElementsByTagName("RegistroAduana", "http://www.sat.gob.mx/registroaduana")[0];
+            Assert.Equal("1234567", registro.GetAttribute("numero"));
         }
 
         [Fact]
