@@ -2,6 +2,7 @@ using NorlaTix.Tests;
 using System;
 using System.Data;
 using System.IO;
+using System.Linq;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.DataAccess;
@@ -85,6 +86,42 @@ namespace AuditaNETCore.Tests
             DataRow[] settled = report.Tables[0].Rows[0].GetChildRows("Impuestos");
             Assert.Equal("U-1", Assert.Single(settled)["IdDocumentoSAT"]);
             Assert.Single(dal.ObtenerComplementosPagoSAT(new DateTime(2024, 2, 1), new DateTime(2024, 2, 28), "", "Timbrado", "", "").Tables);
+        }
+
+        [Fact]
+        public void TheDayByDayExportSumsAVouchersWithholdingsOnce()
+        {
+            // a supplier's voucher of 5 March 2024 with ISR and IVA withheld and two transfer taxes, as the SAT import stores them
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('gMaestraSAT', 0, 'SatDia')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SatDia (NUM_DOC INT, AgrupacionIdSAT INT, AñoSAT INT, CanceladoSAT BIT, CanceladoContabilizadoSAT BIT, ClaveNominaSAT NVARCHAR(50), " +
+                "FechaFacturacionSAT DATETIME, FechaGeneracionPolizaSAT DATETIME, FechaPagoSAT NVARCHAR(30), FechaTimbradoSAT DATETIME, FolioSAT NVARCHAR(20), IdPDFSAT INT, " +
+                "InformacionSAT NVARCHAR(50), IsValidSAT BIT, IvaSAT FLOAT, MesSAT NVARCHAR(20), MonedaSAT NVARCHAR(5), OrigenSAT NVARCHAR(50), PeriodicidadPagoSAT NVARCHAR(20), " +
+                "PolizaGeneradaSAT BIT, RazonSocialEmisorSAT NVARCHAR(100), RazonSocialReceptorSAT NVARCHAR(100), RFCEmisorSAT NVARCHAR(20), RFCReceptorSAT NVARCHAR(20), " +
+                "SerieSAT NVARCHAR(20), SubtotalSAT FLOAT, TipoComprobanteSAT NVARCHAR(5), TipoDeCambioSAT FLOAT, TipoNominaSAT NVARCHAR(5), TotalSAT FLOAT, uuidSAT NVARCHAR(50), " +
+                "AcuseCanceladoSAT NVARCHAR(50), DescuentoSAT FLOAT, ISHPorcentajeSAT FLOAT, ISHImporteSAT FLOAT, VersionCFDISAT NVARCHAR(5), FormaDePagoSAT NVARCHAR(5), " +
+                "MetodoDePagoSAT NVARCHAR(5), MontoPagoSAT FLOAT, SucursalSAT NVARCHAR(20))", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO SatDia (NUM_DOC, AñoSAT, CanceladoSAT, FechaFacturacionSAT, FolioSAT, IvaSAT, MesSAT, OrigenSAT, RFCEmisorSAT, RFCReceptorSAT, SerieSAT, " +
+                "SubtotalSAT, TipoComprobanteSAT, TotalSAT, uuidSAT) VALUES (5, 2024, 0, '2024-03-05 10:00', '5', 24, 'Marzo', 'Proveedores', 'AAA010101AAA', 'XAXX010101000', 'A', 150, 'I', 153.33, 'U-5')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE Aud_ImpuestosRetenciones (IdComprobante INT, impuesto NVARCHAR(10), importe FLOAT)", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE Aud_ImpuestosTraslados (IdComprobante INT, impuesto NVARCHAR(10), importe FLOAT)", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE Aud_UserSerie (num_doc INT, Serie NVARCHAR(20), AsignadoAUsuario NVARCHAR(20))", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE Aud_UserSucursal (num_doc INT, Sucursal NVARCHAR(20), AsignadoAUsuario NVARCHAR(20))", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO Aud_ImpuestosRetenciones VALUES (5, 'ISR', 10); INSERT INTO Aud_ImpuestosRetenciones VALUES (5, 'IVA', 10.67)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO Aud_ImpuestosTraslados VALUES (5, 'IVA', 16); INSERT INTO Aud_ImpuestosTraslados VALUES (5, 'IEPS', 8)", cs);
+            GLOBAL.gUsuario = new LORVAVEX.EVRERA.Classes.CLS_USUARIO { Login = "admin", Iniciales = "ADM" };
+            try
+            {
+                var dal = new CLS_gMaestraSAT_DAL { ConnectionString = cs };
+                DataTable day = dal.GetEntityObjectsbyMesAñoExportExcelDaybyDay("Marzo", 2024, false, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_gMaestraSATFieldNames(),
+                    "Proveedores", new DateTime(2024, 3, 5), "%", "", "");
+                DataRow voucher = Assert.Single(day.Rows.Cast<DataRow>());
+                Assert.Equal(10d, Convert.ToDouble(voucher["ISR RETENIDO"]));
+                Assert.Equal(10.67d, Convert.ToDouble(voucher["IVA RETENIDO"]), 2);
+            }
+            finally
+            {
+                GLOBAL.gUsuario = null;
+            }
         }
 
         private static string[] Uuids(DataTable table)
