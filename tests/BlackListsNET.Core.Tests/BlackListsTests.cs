@@ -181,6 +181,46 @@ namespace BlackListsNET.Core.Tests
 
             Assert.Equal("1$%&1$%&OK", digitizer.strResult);
         }
+
+        [Fact]
+        public void ListProcedures_InstalledAgainAfterTheDownload_AreKept()
+        {
+            db.Execute("CREATE PROCEDURE [dbo].[uFillGridListaNegraIndividual_A69_Prov] (@Usuario VARCHAR(10), @Origen INT) AS BEGIN SELECT 1 AS Registros END");
+            db.Execute("CREATE PROCEDURE [dbo].[uFillGridListaRoja_A69] (@BandVerificar INT, @Origen INT) AS BEGIN SELECT 69 AS Registros END");
+
+            new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.CLS_Articulo69DAL().VerifyDefaultProceduresA69(true);
+
+            Assert.Equal(69, Convert.ToInt32(SqlHelper.ExecuteScalar("EXEC [dbo].[uFillGridListaRoja_A69] 1, 1", db.Server.ConnectionString("System"))));
+        }
+
+        [Fact]
+        public void Verification_TemporaryListTable_IsCreatedWithTheListColumns()
+        {
+            var columns = new System.Data.DataTable("Columns") { Columns = { "Name", "TipoDato", "LongDato" } };
+            columns.Rows.Add("Activo", "Logico", "");
+            columns.Rows.Add("RFC", "Text", "13");
+            var list = new System.Data.DataSet { Tables = { columns } };
+            using (var connection = new System.Data.SqlClient.SqlConnection(db.Server.ConnectionString("System")))
+            {
+                connection.Open();
+                Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Download.CLS_DownloadDAL().CreateTableTMP(list, "#TMP_Lista", connection));
+
+                var table = SqlHelper.ExecuteDatatable("SELECT * FROM #TMP_Lista", connection);
+                Assert.Equal(new[] { "Id", "Activo", "RFC" }, table.Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName));
+            }
+        }
+
+        [Fact]
+        public void QRCode_Insert_StoresTheCodeAndReturnsItsId()
+        {
+            db.Execute("INSERT INTO [CONF_BLOQ] ([Name], [HeaderTableName], [Status]) VALUES ('eFact_QRCode', 'eFact_QRCode', 0)");
+            db.Execute("CREATE TABLE [eFact_QRCode] ([Id] INT IDENTITY(1,1) PRIMARY KEY, [Iniciales] NVARCHAR(10), [ComprobanteBookId] INT, [ComprobanteId] INT, [Direction] INT, [QRCode] VARBINARY(MAX))");
+
+            int id = new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.CLS_QRCodeDAL().Insert(new CLS_QRCodeInfo { ComprobanteBookId = 99, ComprobanteId = 7, QRCode = new byte[] { 1, 2, 3 } });
+
+            Assert.Equal(1, id);
+            Assert.Equal(7, Convert.ToInt32(SqlHelper.ExecuteScalar("SELECT [ComprobanteId] FROM [eFact_QRCode] WHERE [Id] = 1", db.Server.ConnectionString("System"))));
+        }
     }
 
     /// <summary>
