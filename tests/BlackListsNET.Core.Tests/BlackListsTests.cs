@@ -211,6 +211,22 @@ namespace BlackListsNET.Core.Tests
         }
 
         [Fact]
+        public void Verification_BeforeTheListCatalogExists_ReturnsTheErrorRow()
+        {
+            string layout = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "Articulo69.xml");
+            System.IO.File.WriteAllText(layout, "<Layout><Emisor><Element>RFC</Element><Type>STRING</Type></Emisor><Emisor><Element>Nombre</Element><Type>STRING</Type></Emisor></Layout>");
+            using (var connection = new System.Data.SqlClient.SqlConnection(db.Server.ConnectionString("System")))
+            {
+                connection.Open();
+                var result = new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer.Verification.CLS_VerificationDAL().ValidateListArticle69_V2(layout, connection, db.Server.ConnectionString("System"));
+
+                var error = Assert.Single(result.Rows.Cast<System.Data.DataRow>());
+                Assert.True((bool)error["Error"]);
+                Assert.NotEmpty(error["Info"].ToString());
+            }
+        }
+
+        [Fact]
         public void QRCode_Insert_StoresTheCodeAndReturnsItsId()
         {
             db.Execute("INSERT INTO [CONF_BLOQ] ([Name], [HeaderTableName], [Status]) VALUES ('eFact_QRCode', 'eFact_QRCode', 0)");
