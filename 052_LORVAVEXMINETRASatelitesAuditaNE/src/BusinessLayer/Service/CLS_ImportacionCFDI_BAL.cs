@@ -192,9 +192,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 }
                 ChangeEstatus(ref WSSolicitud, WSSolicitud.EstatusAuditaNET);
 
-                // The exception is not rethrown, so StartProcess still logs a successful finish
-                // after a failure in this method.
+                // The exception is rethrown, so StartProcess logs the failure and its caller sees it.
                 Processing = false;
+                throw;
             }
         }
 
@@ -227,11 +227,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             ChangeStatusProgress(StepIndex, string.IsNullOrWhiteSpace(MssgImport) ? 100 : -1, string.IsNullOrWhiteSpace(MssgImport) ? "Completo" : "Error", string.IsNullOrWhiteSpace(MssgImport) ? "OK" : MssgImport);
 
             ImportTimer.Stop();
+            if (!string.IsNullOrWhiteSpace(MssgImport))
+                throw new Exception(MssgImport);
 
             CLS_SolicitudInfo WSSolicitud = SolicitudInfo;
             #region Actualizar estatus importada
             CLS_RequestService CLSService = new CLS_RequestService();
-            // The server is told "Importada" even when the import result carries an error message.
             CLSService.UpdateStatusRequestOnServer(WSSolicitud, "Importada");
 
             // A recovery run ends as Recuperada and a normal run ends as Importada.
@@ -394,7 +395,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 Error = ex.Message;
             }
             // The error text is passed as Result, not as Error. A failed import therefore ends up
-            // as a non-empty MssgImport, and the request is still marked imported.
+            // as a non-empty MssgImport, which ImportProcessCompleted throws.
             ImportProcessCompleted(new RunWorkerCompletedEventArgs(Error,null,false));
         }
 

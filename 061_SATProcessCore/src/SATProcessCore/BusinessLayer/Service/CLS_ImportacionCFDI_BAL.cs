@@ -226,10 +226,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         WSSolicitud.EstatusAuditaNET = SATProcessCore.EntityObjects.Enums.SolicitudSAT.Status.RecuperacionFallida;
                         break;
                 }
-                // The exception is not rethrown, so StartProcess still logs that the process ended
-                // correctly.
+                // The exception is rethrown, so StartProcess logs the failure and its caller sees it.
                 ChangeEstatus(ref WSSolicitud, WSSolicitud.EstatusAuditaNET);
                 Processing = false;
+                throw;
             }
         }
 
