@@ -167,9 +167,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 {
                     Funciones.Log($"Solicitud: {dr.IdSolicitud} | {dr.InvoiceType} | {dr.EstatusAuditaNET} | {dr.FechaInicial} - {dr.FechaFinal}", "General-Monitor");
 
-                    // This lookup uses IdSolicitud alone, not the project pair, so it may return
-                    // another project's request that shares the same IdSolicitud.
-                    CLS_SolicitudInfo dt = _SolicitudesPendientes.Find(dr.IdSolicitud);
+                    // The lookup pairs Id with ProjectId, so another project's request with the
+                    // same IdSolicitud is not taken for this one.
+                    CLS_SolicitudInfo dt = _SolicitudesPendientes.FindByIdAndIdProject(dr.Id, dr.ProjectId);
                     if(dt != null)
                     {
                         // A web-scraping request is flagged Procesando while the scrape runs. It

@@ -136,11 +136,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 Initializer.Verify();
                 SATProcessCore.Global.Funciones.ResetExecutionStatus();
 
-                // A token source left over from an earlier Start is disposed before the new one is
-                // made. Stop nulls it, so this only matters when Start runs twice without a Stop
-                // in between.
+                // A token source left over from an earlier Start is cancelled, which ends its loop,
+                // and disposed before the new one is made. Stop nulls it, so this only matters when
+                // Start runs twice without a Stop in between.
                 if (MonitoringTokenSource != null)
                 {
+                    MonitoringTokenSource.Cancel();
                     MonitoringTokenSource.Dispose();
                 }
 
@@ -196,9 +197,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         public void Monitoring()
         {
             SATProcessCore.Global.Funciones.Log("Monitoring... ", "inicio de servicio");
-            // The token source is read on every pass; once Stop has set it to null, this read
-            // throws outside the try block and ends the loop task.
-            while (!MonitoringTokenSource.IsCancellationRequested)
+            // The loop keeps the token of the source it was started with, so Stop, or a new
+            // Start, ends it on its next pass.
+            var source = MonitoringTokenSource;
+            if (source == null) return;
+            System.Threading.CancellationToken token = source.Token;
+            while (!token.IsCancellationRequested)
             {
                 try
                 {
