@@ -237,7 +237,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
                 // The extension comparison ignores case, so a file ending in ".TXT" is read as
                 // text too.
                 if (string.Equals(file.Extension, ".txt", StringComparison.OrdinalIgnoreCase)){
-                    System.IO.StreamReader sreader = new System.IO.StreamReader(path);
+                    using (System.IO.StreamReader sreader = new System.IO.StreamReader(path)){
                     string fileLines = string.Empty;
                     while ((fileLines = sreader.ReadLine()) != null){
                         CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWSPLASH", MssgGral = string.Format("Procesando archivos...{0} ", count), MssgDet = new FileInfo(path).Name });
@@ -254,6 +254,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
                         }
                     }
                     sreader.Close();
+                    }
                 }
                 else
                 {
@@ -844,10 +845,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "BEGIN" });
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWSPLASH", MssgGral = "Por favor espere...", MssgDet = "Obteniendo pagos no emitidos" });
                 // The three arguments are passed to the BAL unchanged. A null or empty result ends
-                // the method without writing a file or sending FINISHEDALL.
+                // the method without writing a file; outside automatic mode it sends FINISHEDALL.
                 DataTable ReportNotCRP = new CLS_PagosERP_BAL().CargarReportePagosNoTimbrados("", "", "P");
                 if (ReportNotCRP == null || ReportNotCRP.Rows.Count <= 0)
-                { return; }
+                {
+                    if (!IsAutomatic)
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHEDALL", MssgGral = "No se encontraron pagos no emitidos" });
+                    return;
+                }
 
                 // The list is saved in the success folder as "<company RFC>.txt". Each run
                 // overwrites the previous file for that RFC.
@@ -1302,6 +1307,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
                 // Each load starts from a new empty table, so earlier rows and their error flags
                 // are dropped.
                 TablaTemporal = new DataTable();
+                ErrorAlCargar = false;
                 CargarEstructuraTabla();
                 LayoutGridControl.DataSource = null;
                 filesPath = TxtbuttonEdit.Text;
@@ -1340,6 +1346,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
             string[] FilePath;
             try{
                 TablaTemporal = new DataTable();
+                ErrorAlCargar = false;
                 CargarEstructuraTabla();
                 LayoutGridControl.DataSource = null;
                 // The final true allows several files to be selected. They are joined with "|" so
@@ -1400,7 +1407,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNETWinForms.Forms.ERP {
                         bEnableEvents = true;
                         LoadingSplash.Hide();
                         if (!IsAutomatic){
-                            MessageBox.Show(string.Format("El proceso termino con errores: {0}", e.Response.MssgGral), "Error", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                            MessageBox.Show(string.Format("El proceso termino con errores: {0}", string.IsNullOrEmpty(e.Response.MssgError) ? e.Response.MssgGral : e.Response.MssgError), "Error", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
                         else
                             this.Close();
