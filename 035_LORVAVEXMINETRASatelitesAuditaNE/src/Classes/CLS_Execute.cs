@@ -396,7 +396,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
         {
             try
             {
-                if (_params.Count == 0)
+                if (_params == null || _params.Count < 2)
                     throw new Exception("Cantidad incorrecta de parametros, se espera IdElemento TipoElemento ValorPregunta1 | ValorPregunta2 | ValorPreguntaN |");
 
                 int elementID;
@@ -493,37 +493,33 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
 
                 if (_params.Contains("&EJERCICIO"))
                 {
-                    _params.Remove("&EJERCICIO");
-                    _params.Add(DateTime.Now.Year.ToString());
+                    _params[_params.IndexOf("&EJERCICIO")] = DateTime.Now.Year.ToString();
                 }
 
                 if (_params.Contains("&FACTURA_DIRECCION"))
                 {
-                    _params.Remove("&FACTURA_DIRECCION");
-                    _params.Add("Emitidas");
+                    _params[_params.IndexOf("&FACTURA_DIRECCION")] = "Emitidas";
                 }
 
                 if (_params.Contains("&CFDI_TIPO"))
                 {
-                    _params.Remove("&CFDI_TIPO");
-                    _params.Add("Ingreso");
+                    _params[_params.IndexOf("&CFDI_TIPO")] = "Ingreso";
                 }
 
                 if (_params.Contains("&REGIMEN"))
                 {
-                    _params.Remove("&REGIMEN");
-                    _params.Add("Todos");
+                    _params[_params.IndexOf("&REGIMEN")] = "Todos";
                 }
                 #endregion
 
-                // With three or more items, index 3 is read as well, so a list of exactly three
-                // items reaches that line without a fourth element.
+                // With three or more items, index 2 is checked, and index 3 only when a fourth
+                // item exists.
                 if (_params.Count() >= 3)
                 {
                     if (!Enum.IsDefined(typeof(CLS_VisoresSATDataInfo.FacturaDireccionEnum), _params[2]))
                         throw new Exception("Factura Direccion (" + _params[2] + ") no existe!");
 
-                    if (!Enum.IsDefined(typeof(CLS_VisoresSATDataInfo.CFDITipoEnum), _params[3]))
+                    if (_params.Count() >= 4 && !Enum.IsDefined(typeof(CLS_VisoresSATDataInfo.CFDITipoEnum), _params[3]))
                         throw new Exception("Tipo CFDI (" + _params[3] + ") no existe!");
                 }
 
@@ -534,14 +530,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
                 int ejercicio = DateTime.Now.Year;
 
                 // overwrite ejercicio when defined by parameter
-                if (_params.Count() >= 2)
-                    int.TryParse(_params[1], out ejercicio);
+                if (_params.Count() >= 2 && !int.TryParse(_params[1], out ejercicio))
+                    ejercicio = DateTime.Now.Year;
 
                 visoresForm.Ejercicio = ejercicio;
 
                 // Only the Comprobantes viewer reads direccion, tipo CFDI and regimen, which
                 // requires at least five grouped items (indexes 2 to 4).
-                if (_TipoVisorEnum == CLS_VisoresSATDataInfo.TipoVisorEnum._00Comprobantes)
+                if (_TipoVisorEnum == CLS_VisoresSATDataInfo.TipoVisorEnum._00Comprobantes && _params.Count() >= 5)
                 {
                     CLS_VisoresSATDataInfo.FacturaDireccionEnum _FacturaDireccionEnum;
                     Enum.TryParse<CLS_VisoresSATDataInfo.FacturaDireccionEnum>(_params[2], out _FacturaDireccionEnum);
