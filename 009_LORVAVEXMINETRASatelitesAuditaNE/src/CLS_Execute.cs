@@ -339,7 +339,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Classes
             {
                 // Expected layout: element id, element type name, then question values each closed
                 // by "|".
-                if (_params.Count < 2)
+                if (_params == null || _params.Count < 2)
                     throw new Exception("Cantidad incorrecta de parametros, se espera IdElemento TipoElemento ValorPregunta1 | ValorPregunta2 | ValorPreguntaN |");
 
                 int IdElemento;
