@@ -261,7 +261,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
 
         /// <summary>
         /// This is async void, so the Load handler's try/catch only covers the part before the
-        /// first await. An exception rethrown here after the await does not reach that catch.
+        /// first await. An error after the await is therefore shown here.
         /// </summary>
         private async void InicializarNavegador()
         {
@@ -285,7 +285,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             }
             catch (Exception ex)
             {
-                throw new Exception("InicializarNavegador: " + ex.Message);
+                MessageBox.Show("InicializarNavegador: " + ex.Message, "Ha ocurrido un error", MessageBoxButtons.OK);
             }
         }
 

@@ -179,6 +179,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
         /// </summary>
         async void InicializarNavegador()
         {
+            try
+            {
             await StartBrowser();
             this.CallBack.FireEvent(new CLS_BackgroundResponseInfo()
             {
@@ -187,6 +189,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                 StepCustom = "SHOWLOADING",
             });
             this.WebViewEdge.CoreWebView2.Navigate(Links.VisorHome);
+            }
+            catch (Exception ex)
+            {
+                System.Windows.Forms.MessageBox.Show("InicializarNavegador: " + ex.Message, "Ha ocurrido un error", System.Windows.Forms.MessageBoxButtons.OK);
+            }
         }
         private void Callback_GralCallBack(object sender, LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BackgroundTask2.CLS_BackgroundResponse e)
         {
