@@ -286,10 +286,9 @@ namespace AuditaNET.Classes
                 if (new FileInfo(path).Extension.ToLower() == ".txt")
                 {
                     //Leemos el archivo
-                    StreamReader sr = new StreamReader(path);
+                    using (StreamReader sr = new StreamReader(path))
+                    {
                     string texto = string.Empty;
-                    // The reader is closed only after the loop ends normally. An exception inside
-                    // the loop leaves the file open until it is finalized.
                     while ((texto = sr.ReadLine()) != null)
                     {
                         CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWSPLASH", MssgGral = string.Format("Procesando archivos...{0} ", count), MssgDet = new FileInfo(path).Name });
@@ -314,6 +313,7 @@ namespace AuditaNET.Classes
                         }
                     }
                     sr.Close();
+                    }
                 }
                 else
                 {
