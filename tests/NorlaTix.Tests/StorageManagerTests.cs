@@ -101,6 +101,17 @@ namespace NorlaTix.Tests
             Assert.True(Convert.ToInt32(Scalar("SELECT NUM_DOC FROM StorageFiles WHERE BookId = " + _bookId + " AND [FileName] = 'paquete9.zip'")) < 0);
         }
 
+        [Fact]
+        public void GetDocument_OfAFileWhoseRowIsGoneGivesNoDocument()
+        {
+            Configure(_bookId, "DATABASE", _connectionString, "Consultas " + _bookId);
+            var storage = new StorageManager(_connectionString);
+            storage.SaveDocument(NewDocument(15, "ya no existe"));
+            Scalar("DELETE FROM [Consultas" + _bookId + "]");
+
+            Assert.Null(storage.GetDocument(FilterFor(15)));
+        }
+
         private object Scalar(string query)
         {
             using (var connection = new SqlConnection(_connectionString))
