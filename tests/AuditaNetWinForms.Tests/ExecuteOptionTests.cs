@@ -96,6 +96,26 @@ namespace AuditaNetWinForms.Tests
         }
 
         [Fact]
+        public void SatViewersOption_WithTheYearPlaceholderAndThreeValues_OpensTheViewer()
+        {
+            // The viewer finds the WebView2 runtime among the current user's installed programs (else it downloads it).
+            const string runtime = @"SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\WebView2Pruebas";
+            using (var key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(runtime))
+                key.SetValue("DisplayName", "Microsoft Edge WebView2 Runtime");
+            try
+            {
+                var (result, windows) = Run("admin admin ANDF Otros | &EJERCICIO | Emitidas |");
+
+                Assert.Equal(1, result);
+                Assert.Equal(new[] { "xANC140010" }, windows);
+            }
+            finally
+            {
+                Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(runtime);
+            }
+        }
+
+        [Fact]
         public void WrongPassword_IsRefusedAndOpensNothing()
         {
             var (result, windows) = Run("admin wrong ANDE 2023");
