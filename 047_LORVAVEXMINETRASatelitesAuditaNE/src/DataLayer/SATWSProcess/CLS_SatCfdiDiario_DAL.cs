@@ -807,7 +807,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format("Consultar: {0}", ex.StackTrace));
+                throw new Exception(string.Format("Consultar: {0}", ex.Message));
             }
         }
 
@@ -905,7 +905,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format("Consultar: {0}", ex.StackTrace));
+                throw new Exception(string.Format("Consultar: {0}", ex.Message));
             }
         }
 
@@ -1010,7 +1010,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format("ConsultarMultiEmp: {0}", ex.StackTrace));
+                throw new Exception(string.Format("ConsultarMultiEmp: {0}", ex.Message));
             }
         }
 
