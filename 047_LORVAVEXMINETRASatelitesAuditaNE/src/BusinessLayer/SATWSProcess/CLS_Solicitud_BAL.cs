@@ -417,7 +417,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
               return  SolicitudDAL.getEstatus(Firstday,Lastday,builderconnection);
             }
             catch (Exception ex) {
-                throw new Exception("Error:{0}",ex);
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
 
@@ -430,7 +430,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
                 return SolicitudDAL.getEstatusbyfechas(fechas, fechat, builderconnection);
             }
             catch (Exception ex) {
-                throw new Exception("Error:{0}", ex);
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
 
@@ -456,7 +456,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
                 return SolicitudDAL.getSolicitudMultiEmpresa(anio,numbermonth,_ConnectionString);
             }
             catch (Exception ex) {
-                throw new Exception("Error:{0}",ex);
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
 
@@ -498,7 +498,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
                 return SolicitudDAL.getSolicitudMultiEmpresabyID(idGenerico, getConneccion(projectID));
             }
             catch (Exception ex) {
-                throw new Exception("Error:{0}", ex);
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
 
@@ -510,7 +510,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
             }
             catch (Exception ex)
             {
-                throw new Exception("Error:{0}", ex);
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
 
@@ -519,7 +519,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
                 return SolicitudDAL.getSolicitudInfobyID(idGenerico);
             }
             catch (Exception ex) {
-                throw new Exception("Error:{0}", ex);
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
 
@@ -535,7 +535,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
             }
             catch (Exception ex)
             {
-                throw new Exception("Error:{0}", ex);
+                throw new Exception(string.Format("Error: {0}", ex.Message), ex);
             }
         }
 
