@@ -1415,7 +1415,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         if (Day.AnalisisExecutado == Diario.TiposComprobante.Ninguno ||
                             Day.CantidadEmitidosSAT == 0 || Day.CantidadRecibidoSAT == 0 || CantidadBD > CantidadSAT)
                         {
-                            if (Day.CantidadEmitidosSAT == 0 && (Day.AnalisisExecutado != Diario.TiposComprobante.Emitidos ||
+                            if (Day.CantidadEmitidosSAT == 0 && (Day.AnalisisExecutado != Diario.TiposComprobante.Emitidos &&
                                 Day.AnalisisExecutado != Diario.TiposComprobante.Ambos)
                                 || (Day.CantidadRecibidoSAT != 0 && Day.CantidadEmitidosSAT < Day.CantidadEmitidosBD))
                             {
