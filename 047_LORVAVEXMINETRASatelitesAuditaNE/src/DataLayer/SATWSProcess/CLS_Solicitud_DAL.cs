@@ -1096,13 +1096,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 StringBuilder sqlquery = new StringBuilder();
                 // Same two-step lookup as getSolicitudInfobyID, run against the database given by
                 // the connection string.
-                sqlquery.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName + " where IdSolicitud='" + EscaparTexto(idGenerico) + "')>0");
+                sqlquery.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscaparTexto(idGenerico) + "')>0");
                 sqlquery.AppendLine("begin");
-                sqlquery.AppendLine("select * from " + HeaderTableName + " where IdSolicitud='" + EscaparTexto(idGenerico) + "'");
+                sqlquery.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscaparTexto(idGenerico) + "'");
                 sqlquery.AppendLine("end");
                 sqlquery.AppendLine("else");
                 sqlquery.AppendLine("begin");
-                sqlquery.AppendLine("select * from " + HeaderTableName + " where IdSolicitudUsuario='" + EscaparTexto(idGenerico) + "'");
+                sqlquery.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitudUsuario='" + EscaparTexto(idGenerico) + "'");
                 sqlquery.AppendLine("end");
                 dtResultado = SqlHelper.ExecuteDatatable(sqlquery.ToString(), BuildConnection);
                 if (dtResultado != null && dtResultado.Rows.Count > 0)
