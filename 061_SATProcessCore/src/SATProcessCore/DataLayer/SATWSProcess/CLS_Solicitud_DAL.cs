@@ -688,16 +688,16 @@ namespace SATProcessCore.DataLayer.SATWSProcess
             try {
                 lock (LockObject) {
 
-                    // Releasing a request sets its priority to 0 and then shifts every request in
-                    // EsperaDescarga or EsperaRecuperacion down by one. For example, priorities 3, 4 and 5
-                    // become 2, 3 and 4.
+                    // Releasing a request shifts every request in EsperaDescarga or EsperaRecuperacion
+                    // queued behind it down by one and then sets its priority to 0. For example,
+                    // releasing 3 of priorities 3, 4 and 5 leaves 3 and 4.
                     SqlHelper.ExecuteNonQuery(string.Empty
                         + string.Format("BEGIN TRY {0}", "\n")
                         + string.Format("  BEGIN TRANSACTION {0}", "\n")
+                        + string.Format("      UPDATE {0} SET {1}={1}-1 WHERE ({2} = {3} OR {2} = {4}) AND {1} > (SELECT {1} FROM {0} WHERE NUM_DOC={5}) {6}",
+                        HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)SolicitudSAT.Status.EsperaDescarga, (int)SolicitudSAT.Status.EsperaRecuperacion, Num_Doc, "\n")
                         + string.Format("      UPDATE {0} SET {1}=0 WHERE NUM_DOC={2} {3}",
                         HeaderTableName, "PrioridadEnCola", Num_Doc, "\n")
-                        + string.Format("      UPDATE {0} SET {1}={1}-1 WHERE {2} = {3} OR {2} = {4} {5}",
-                        HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)SolicitudSAT.Status.EsperaDescarga, (int)SolicitudSAT.Status.EsperaRecuperacion, "\n")
                         + string.Format("  COMMIT TRANSACTION {0}", "\n")
                         + string.Format("END TRY {0}", "\n")
                         + string.Format("BEGIN CATCH {0}", "\n")
