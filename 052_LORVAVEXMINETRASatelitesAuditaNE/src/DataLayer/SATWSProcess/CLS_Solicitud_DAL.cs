@@ -619,17 +619,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         {
             try
             {
-                // Takes a request out of the queue: its priority goes to 0, then every row in
-                // Esperando or Reintento moves up one slot. Both updates share one transaction, so
+                // Takes a request out of the queue: every row in Esperando or Reintento queued
+                // behind it moves up one slot, then its priority goes to 0. Both updates share one transaction, so
                 // the queue is never left half shifted. SQL errors are caught inside the batch and
                 // rolled back, so a failure here does not surface as an exception.
                 SqlHelper.ExecuteNonQuery(string.Empty +
                     string.Format("BEGIN TRY {0}", "\n") +
                     string.Format("  BEGIN TRANSACTION {0}", "\n") +
+                    string.Format("      UPDATE {0} SET {1}={1}-1 WHERE ({2} = {3} OR {2} = {4}) AND {1} > (SELECT {1} FROM {0} WHERE NUM_DOC={5}) {6}",
+                     HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)CLS_SolicitudInfo.Estatus.Esperando, (int)CLS_SolicitudInfo.Estatus.Reintento, Num_Doc, "\n") +
                     string.Format("      UPDATE {0} SET {1}=0 WHERE NUM_DOC={2} {3}",
                      HeaderTableName, "PrioridadEnCola", Num_Doc, "\n") +
-                    string.Format("      UPDATE {0} SET {1}={1}-1 WHERE {2} = {3} OR {2} = {4} {5}",
-                     HeaderTableName, "PrioridadEnCola", "EstatusAuditaNET", (int)CLS_SolicitudInfo.Estatus.Esperando, (int)CLS_SolicitudInfo.Estatus.Reintento, "\n") +
                     string.Format("  COMMIT TRANSACTION {0}", "\n") +
                     string.Format("END TRY {0}", "\n") +
                     string.Format("BEGIN CATCH {0}", "\n") +
