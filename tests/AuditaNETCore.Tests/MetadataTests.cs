@@ -1,6 +1,7 @@
 using NorlaTix.Tests;
 using System;
 using System.IO;
+using System.Linq;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
@@ -66,6 +67,22 @@ namespace AuditaNETCore.Tests
             Assert.Equal(new DateTime(2024, 1, 10), days[0].Fecha);
             Assert.Equal(new[] { 2, 1, 2, 1 }, new[] { days[0].CantidadEmitidosSAT, days[0].CantidadRecibidoSAT, days[0].CantidadEmitidosBD, days[0].CantidadRecibidosBD });
             Assert.Equal(new[] { 0, 2, 0, 1 }, new[] { days[1].CantidadEmitidosSAT, days[1].CantidadRecibidoSAT, days[1].CantidadEmitidosBD, days[1].CantidadRecibidosBD });
+        }
+
+        [Fact]
+        public void ReleasingAQueuedRequestMovesUpOnlyTheRequestsQueuedBehindIt()
+        {
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('SATWSSolicitud', 0, 'Solicitudes')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE Solicitudes (NUM_DOC INT, EstatusAuditaNET INT, PrioridadEnCola INT)", cs);
+            // three requests waiting for download (10) at places 1, 2 and 3; the second has just started downloading (7)
+            SqlHelper.ExecuteNonQuery("INSERT INTO Solicitudes VALUES (1, 10, 1)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO Solicitudes VALUES (2, 7, 2)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO Solicitudes VALUES (3, 10, 3)", cs);
+
+            new CLS_Solicitud_BAL().RemovePriority(2);
+
+            var places = SqlHelper.ExecuteDatatable("SELECT PrioridadEnCola FROM Solicitudes ORDER BY NUM_DOC", cs);
+            Assert.Equal(new[] { 1, 0, 2 }, new[] { 0, 1, 2 }.Select(i => Convert.ToInt32(places.Rows[i][0])).ToArray());
         }
 
         private void Insert(string table, int numDoc, string uuid, string fecha, string emisor, string receptor)
