@@ -551,6 +551,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     ConnectionString = coneccion
                 };
                 CompanyInfo = CompaniaBAL.GetCompaniaInfo();
+                if (CompanyInfo == null)
+                    return string.Empty;
                 if (!String.IsNullOrEmpty(CompanyInfo.RazonSocial))
                     return CompanyInfo.RazonSocial;
                 else
