@@ -314,9 +314,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
 
                             if (p == null)
                             {
-                                System.Windows.Forms.MessageBox.Show(string.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", Id));
-                                Environment.Exit(0);
-                                return;
+                                throw new Exception(string.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", Id));
                             }
 
                             P = new CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo();
@@ -370,8 +368,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
 
                     if (!SqlHelper.VerifyDatabaseConnection(GLOBAL.CONFIG.SystemConnectionString))
                     {
-                        System.Windows.Forms.MessageBox.Show(string.Format("No fue posible conectarse al proyecto especificado: {0}", Id));
-                        Environment.Exit(0);
+                        throw new Exception(string.Format("No fue posible conectarse al proyecto especificado: {0}", Id));
                     }
                 }
             }
@@ -740,7 +737,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
         {
             try
             {
-                if (ParameterList == null || ParameterList.Count < 1)
+                if (ParameterList == null || ParameterList.Count < 2)
                     throw new Exception("No se recibieron los parámetros necesarios: " + "ANDG" + " " + "[IdSolicitud]" + " " + "[D = DESCARGA, E = EXTRACCION, I = IMPORTACION]" + " " + "[PROJECT_ID]");
 
                 //Instanciar.
@@ -852,7 +849,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
             }
             catch (Exception ex)
             {
-                throw new Exception("PerformProcesar: " + ex.Message + " | "+ex.StackTrace);
+                throw new Exception("PerformProcesar: " + ex.Message + " - "+ex.StackTrace);
             }
         }
 
