@@ -401,11 +401,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
 
                             if (projectFromSys == null)
                             {
-                                System.Windows.Forms.MessageBox.Show(String.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", parseProject));
-                                // Unlike the int overload, this shows a message box and ends the
-                                // process with exit code 0, so no response is returned to the
-                                // caller.
-                                Environment.Exit(0);
+                                // Throws like the int overload, so the caller gets an OK-false
+                                // response.
+                                throw new Exception(String.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", parseProject));
                             }
 
                             project = new CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo()
@@ -475,8 +473,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
                     // the selected project's database can be reached.
                     if (!LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString))
                     {
-                        System.Windows.Forms.MessageBox.Show(String.Format("No fue posible contectarse al proyecto especificado: {0}", parseProject));
-                        Environment.Exit(0);
+                        throw new Exception(String.Format("No fue posible contectarse al proyecto especificado: {0}", parseProject));
                     }
                 }
             }
@@ -560,7 +557,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
         {
             try
             {
-                if (ParameterList == null || ParameterList.Count < 4)
+                if (ParameterList == null || ParameterList.Count < 6)
                     throw new Exception("No se recibieron los parámetros necesarios: ANCM [FechaInicial] [FechaFinal] [Emitidos/Recibidos] [Sobreescribir] [MantenerXML] [Días]");
 
                 LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_EnvioSolicitud EnvioSolProcess = new Core.BusinessLayer.SATWSProcess.CLS_EnvioSolicitud();
