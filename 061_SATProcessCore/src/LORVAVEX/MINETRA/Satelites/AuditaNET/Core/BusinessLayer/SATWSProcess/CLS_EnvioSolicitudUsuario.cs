@@ -784,8 +784,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             { CargarEstructuraTabla(dtMetadataSAT); }
 
             //Validacion de que si exista el formato de salto de linea del Se esperaba
-            File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(path), @"[^\r]\n", ""));
-            StreamReader archivo = new StreamReader(path);
+            if (File.ReadAllText(path).Contains("\r\n"))
+                File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(path), @"(?<!\r)\n", ""));
+            using (StreamReader archivo = new StreamReader(path))
+            {
 
             DataRow dRow;
             string renglon = string.Empty;
@@ -823,7 +825,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                     dtMetadataSAT.Rows.Add(dRow);
                 }
             }
-            archivo.Close();
+            }
             return dtMetadataSAT;
         }
 
@@ -1585,7 +1587,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         }
 
                         // Same line-break cleanup as LoadFile, rewritten on disk before reading.
-                        File.WriteAllText(Archivo, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Archivo), @"[^\r]\n", ""));
+                        if (File.ReadAllText(Archivo).Contains("\r\n"))
+                            File.WriteAllText(Archivo, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Archivo), @"(?<!\r)\n", ""));
                         using (StreamReader archivo = new StreamReader(Archivo))
                         {
                             DataRow dRow;
