@@ -331,11 +331,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 // Character 10 is the line feed.
                 char removecaracter = Convert.ToChar(10);
                 string currentFileContent = File.ReadAllText(path);
-                // Removes line feeds that do not follow a carriage return, each together with the
-                // character before it. Then the remaining line feeds become spaces. ReadAllLines
-                // below still splits on the carriage returns that are left, so CRLF-terminated
+                // Removes line feeds that do not follow a carriage return. A file with LF endings
+                // only is first given CRLF endings. Then the remaining line feeds become spaces.
+                // ReadAllLines below still splits on the carriage returns that are left, so
                 // records stay one per line.
-                string newFileContent = Regex.Replace(currentFileContent, @"[^\r]\n", "");
+                string newFileContent = currentFileContent.Contains("\r\n") ? Regex.Replace(currentFileContent, @"(?<!\r)\n", "") : currentFileContent.Replace("\n", "\r\n");
                 string newtext = newFileContent.Replace(removecaracter.ToString(), " ");
 
                 // Overwrites the source file with the cleaned text.
