@@ -105,9 +105,10 @@ namespace AuditaNET.Forms.SATProcess
                 if (this.TablaTemporal.Columns.Count < 1)
                     this.CargarEstructuraTabla();
                 // Rewrites the file so that only CRLF ends a record. Any LF not preceded by CR is
-                // removed together with the character before it, so a field that wraps onto a new
-                // line is joined back before ReadLine splits the file.
-                File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"[^\r]\n", ""));
+                // removed, so a field that wraps onto a new line is joined back before ReadLine
+                // splits the file. A file with LF endings only is read as it is.
+                if (File.ReadAllText(path).Contains("\r\n"))
+                    File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"(?<!\r)\n", ""));
                 StreamReader sr = new StreamReader(path);
                 DataRow row;
                 string line;

@@ -89,10 +89,11 @@ namespace AuditaNET.Forms.SATProcess
                 }
 
                 // Rewrites the file in place before reading it. The pattern matches a line feed
-                // not preceded by a carriage return, together with the single character before it,
-                // and removes both. This leaves CRLF as the only line break the reader splits
-                // records on.
-                File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"[^\r]\n", ""));
+                // not preceded by a carriage return and removes it. This leaves CRLF as the only
+                // line break the reader splits records on. A file with LF endings only is read as
+                // it is.
+                if (File.ReadAllText(path).Contains("\r\n"))
+                    File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"(?<!\r)\n", ""));
                 StreamReader objReader = new StreamReader(path);
                 DataRow newRow;
                 string strLine;

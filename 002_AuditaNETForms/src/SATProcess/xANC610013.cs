@@ -104,11 +104,12 @@ namespace AuditaNET.Forms.SATProcess
                 if (TablaTemporal.Columns.Count < 1)
                     CargarEstructuraTabla();
 
-                // Before reading, every LF that is not preceded by CR is removed together with the
-                // character in front of it, and the file is rewritten in place. A record broken by
-                // a bare line feed therefore becomes one physical line, but the character before
-                // the break is lost and the source file on disk is changed for good.
-                System.IO.File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(System.IO.File.ReadAllText(path), @"[^\r]\n", ""));
+                // Before reading, every LF that is not preceded by CR is removed, and the file is
+                // rewritten in place. A record broken by a bare line feed therefore becomes one
+                // physical line, and the source file on disk is changed for good. A file with LF
+                // endings only is read as it is.
+                if (System.IO.File.ReadAllText(path).Contains("\r\n"))
+                    System.IO.File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(System.IO.File.ReadAllText(path), @"(?<!\r)\n", ""));
                 sr = new StreamReader(path);
                 line = string.Empty;
                 int i = 1;

@@ -1670,7 +1670,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                         // Same line-joining rewrite as LoadFile, applied to the demo config before
                         // it is read.
-                        File.WriteAllText(Archivo, Regex.Replace(File.ReadAllText(Archivo), @"[^\r]\n", ""));
+                        if (File.ReadAllText(Archivo).Contains("\r\n"))
+                            File.WriteAllText(Archivo, Regex.Replace(File.ReadAllText(Archivo), @"(?<!\r)\n", ""));
                         using (StreamReader file = new StreamReader(Archivo))
                         {
                             DataRow rCatalogo;
