@@ -276,9 +276,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                                 List<CLS_ComercioExteriorSATInfo> ListaComercioExterior = ioXMLBAL.GetComercioExteriorList();
 
-                                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
+                                string headerImpTrasladosTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
 
-                                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
+                                string headerImpRetencionesTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
 
                                 string gFacturasTableHeaderStr = gMaestraDAl.GetHeaderTableName("gComprobanteSATENC");
 
@@ -432,7 +432,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                 if (ListaPagosSAT.Count == 0 && nominaEntity12List.Count == 0 && nominaEntityList.Count == 0)
                                 {
                                     #region "Nota de agregar solo un registro"
-                                    string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, ListaPagosSAT, nominaEntity12List, gRecibosSATHeaderTableName, cfdi32, nominaEntity, ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName, addendaNumOrdenInfo, AddendaNumOrdenSATHeaderTableName, complementoValesInfo, ValesDeDespensaSATHeaderTableName, ValesDeDespensaSATDetailTableName, estadoDeCuentaCombustibleInfo,
+                                    string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName, gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, ListaPagosSAT, nominaEntity12List, gRecibosSATHeaderTableName, cfdi32, nominaEntity, ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName, addendaNumOrdenInfo, AddendaNumOrdenSATHeaderTableName, complementoValesInfo, ValesDeDespensaSATHeaderTableName, ValesDeDespensaSATDetailTableName, estadoDeCuentaCombustibleInfo,
                                         EstadoDeCuentaCombustibleSATHeaderTableName);
                                     #endregion
 
@@ -467,7 +467,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                             }
                                             // Each call gets a single-item list, so every record
                                             // holds just one payment.
-                                            string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, listaPago, nominaEntity12List, gRecibosSATHeaderTableName, cfdi32, nominaEntity, ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName);
+                                            string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName, gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, listaPago, nominaEntity12List, gRecibosSATHeaderTableName, cfdi32, nominaEntity, ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName);
                                             if (!string.IsNullOrEmpty(retorno))
                                             {
                                                 throw new Exception(retorno);
@@ -489,7 +489,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                             }
                                             // Each call gets a single-item list, so every record
                                             // holds just one 1.2 payroll entry.
-                                            string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, ListaPagosSAT, listaNomina, gRecibosSATHeaderTableName, cfdi32, nominaEntity, ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName);
+                                            string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName, gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, ListaPagosSAT, listaNomina, gRecibosSATHeaderTableName, cfdi32, nominaEntity, ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName);
                                             if (!string.IsNullOrEmpty(retorno))
                                             {
                                                 throw new Exception(retorno);
@@ -508,7 +508,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                             }
                                             // Payroll 1.1 is passed one entity at a time through
                                             // the nominaEntity parameter instead of a list.
-                                            string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, ListaPagosSAT, nominaEntity12List, gRecibosSATHeaderTableName, cfdi32, nominaEntityList[i1], ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName);
+                                            string retorno = gMaestraSAT_DAL.Save2(gMaestraInfo, gComprobanteInfo, ListaImpuestosTrasladados, ListaImpuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName, gFacturasTableHeaderStr, gFacturasTableDetailStr, gIvaProductHeaderTableName, ComplementosPagosPagoSATHeaderTableName, ComplementosPagosDoctoRelacionadoSATHeaderTableName, ComplementosPagosImpuestosSATHeaderTableName, ComplementosPagosRetencionSATHeaderTableName, ComplementosPagosTrasladosSATHeaderTableName, ref i, ListaPagosSAT, nominaEntity12List, gRecibosSATHeaderTableName, cfdi32, nominaEntityList[i1], ListaComercioExterior, ComercioExteriorSATHeaderTableName, ComercioExteriorMercanciaSATHeaderTableName, MercanciaDescripcionEspecificaSATHeaderTableName);
                                             if (!string.IsNullOrEmpty(retorno))
                                             {
                                                 throw new Exception(retorno);

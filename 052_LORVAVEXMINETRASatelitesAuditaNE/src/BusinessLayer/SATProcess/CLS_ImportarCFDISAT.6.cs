@@ -253,8 +253,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                             List<CLS_ComercioExteriorSATInfo> ComercioExteriorList = oIoXML.GetComercioExteriorList();
 
-                            gMaestraDAL.GetHeaderTableName("Aud_ImpuestosTraslados");
-                            gMaestraDAL.GetHeaderTableName("Aud_ImpuestosRetenciones");
+                            string headerImpTrasladosTableName = gMaestraDAL.GetHeaderTableName("Aud_ImpuestosTraslados");
+                            string headerImpRetencionesTableName = gMaestraDAL.GetHeaderTableName("Aud_ImpuestosRetenciones");
                             string TableNameComprobante = gMaestraDAL.GetHeaderTableName("gComprobanteSATENC");
                             string TableNameConcepto = gMaestraDAL.GetDetailTableName("gComprobanteSATENC");
                             string TableNamePagoPago = gMaestraDAL.GetHeaderTableName("ComplementosPagosPagoSAT");
@@ -380,7 +380,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                 string ResultMessagesSaveTM;
                                 ResultMessagesSaveTM = gMaestraDAL.Save2(ogMaestraInfo, oComprobanteInfo,
                                                         ImpuestosTrasladosList, ImpuestosRetencionesList,
-                                                        "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", TableNameComprobante,
+                                                        headerImpTrasladosTableName, headerImpRetencionesTableName, TableNameComprobante,
                                                         TableNameConcepto, TableNameImpuestoProducto, TableNamePagoPago,
                                                         TableNamePagoDoctoRelacionado, TableNamePagoImpuestos, TableNamePagoRetencion,
                                                         TableNamePagoTraslado, ref NoPago, PagosList, NominaEntityList,
@@ -422,7 +422,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                         string ResultMessagesSaveTM;
                                         ResultMessagesSaveTM = gMaestraDAL.Save2(ogMaestraInfo, oComprobanteInfo,
                                                                 ImpuestosTrasladosList, ImpuestosRetencionesList,
-                                                                "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", TableNameComprobante,
+                                                                headerImpTrasladosTableName, headerImpRetencionesTableName, TableNameComprobante,
                                                                 TableNameConcepto, TableNameImpuestoProducto, TableNamePagoPago,
                                                                 TableNamePagoDoctoRelacionado, TableNamePagoImpuestos, TableNamePagoRetencion,
                                                                 TableNamePagoTraslado, ref NoPago, pagos, NominaEntityList,
@@ -461,7 +461,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                         // full PagosList is still passed.
                                         string ResultMessagesSaveNomina12 = gMaestraDAL.Save2(ogMaestraInfo, oComprobanteInfo,
                                                         ImpuestosTrasladosList, ImpuestosRetencionesList,
-                                                        "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", TableNameComprobante,
+                                                        headerImpTrasladosTableName, headerImpRetencionesTableName, TableNameComprobante,
                                                         TableNameConcepto, TableNameImpuestoProducto, TableNamePagoPago,
                                                         TableNamePagoDoctoRelacionado, TableNamePagoImpuestos, TableNamePagoRetencion,
                                                         TableNamePagoTraslado, ref NoPago, PagosList, nominaNew,
@@ -494,7 +494,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                         // argument one at a time, not in the list argument.
                                         string ResultMessagesNomina11 = gMaestraDAL.Save2(ogMaestraInfo, oComprobanteInfo,
                                                         ImpuestosTrasladosList, ImpuestosRetencionesList,
-                                                        "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", TableNameComprobante,
+                                                        headerImpTrasladosTableName, headerImpRetencionesTableName, TableNameComprobante,
                                                         TableNameConcepto, TableNameImpuestoProducto, TableNamePagoPago,
                                                         TableNamePagoDoctoRelacionado, TableNamePagoImpuestos, TableNamePagoRetencion,
                                                         TableNamePagoTraslado, ref NoPago, PagosList, NominaEntityList,

@@ -87,8 +87,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 UtilImport.ImportEmployee = WSSolicitudInfo.ImportEmployes;
                 UtilImport.ImportEmployeeConcept = WSSolicitudInfo.ImportEmployesProduct;
 
-                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
-                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
+                string headerImpTrasladosTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
+                string headerImpRetencionesTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
                 var gComprobanteSATEncHT = gMaestraDAl.GetHeaderTableName("gComprobanteSATENC");
                 var gComprobanteSATEncDT = gMaestraDAl.GetDetailTableName("gComprobanteSATENC");
                 var componentePagos10HT = gMaestraDAl.GetHeaderTableName("ComplementosPagosPagoSAT");
@@ -376,7 +376,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                 // those complements.
                                 if (complementoPagos10.Count == 0 && lstcomplementoRecibosNomina12.Count == 0 && lstcomplementoRecibosNomina.Count == 0)
                                 {
-                                    var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", gComprobanteSATEncHT,
+                                    var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName, gComprobanteSATEncHT,
                                                                 gComprobanteSATEncDT, gImpuestoProductoHT, componentePagos10HT, componentePagosDoctoHT, componentePagosImpuestosHT, componentesPagosRetenciones, componentesPagosTraslado, ref eSatRow, complementoPagos10, lstcomplementoRecibosNomina12,
                                                                 recibosNominaHT, cmpCFDi32, complementoRecibosNomina, comercioExteriorList, gComercioExteriorHT,
                                                                 gComercioExteriorMercanciaHT, gMercanciaDescripcionEspecificaHT, AddendaNumOrdenInfo, gAddendaNumOrdenHT, ValesDeDespensaInfo, gValesDeDespensaHT, gValesDeDespensaDT);
@@ -405,7 +405,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                                 gMaestraInfo.uuid = string.Format("{0}-{1}", var_UUID, i.ToString());
                                                 gComprobanteInfo.UUID = string.Format("{0}-{1}", var_UUID, i.ToString());
                                             }
-                                            var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones",
+                                            var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName,
                                                                         gComprobanteSATEncHT, gComprobanteSATEncDT, gImpuestoProductoHT, componentePagos10HT, componentePagosDoctoHT, componentePagosImpuestosHT, componentesPagosRetenciones, componentesPagosTraslado, ref eSatRow, cmp, lstcomplementoRecibosNomina12,
                                                                         recibosNominaHT, cmpCFDi32, complementoRecibosNomina, comercioExteriorList, gComercioExteriorHT,
                                                                         gComercioExteriorMercanciaHT, gMercanciaDescripcionEspecificaHT);
@@ -439,7 +439,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                                 gMaestraInfo.uuid = string.Format("{0}-{1}", var_UUID, i.ToString());
                                                 gComprobanteInfo.UUID = string.Format("{0}-{1}", var_UUID, i.ToString());
                                             }
-                                            var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones",
+                                            var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName,
                                                                        gComprobanteSATEncHT, gComprobanteSATEncDT, gImpuestoProductoHT, componentePagos10HT, componentePagosDoctoHT, componentePagosImpuestosHT, componentesPagosRetenciones, componentesPagosTraslado, ref eSatRow, complementoPagos10, cmp,
                                                                        recibosNominaHT, cmpCFDi32, complementoRecibosNomina, comercioExteriorList, gComercioExteriorHT,
                                                                        gComercioExteriorMercanciaHT, gMercanciaDescripcionEspecificaHT);
@@ -467,7 +467,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                                 gMaestraInfo.uuid = string.Format("{0}-{1}", var_UUID, i.ToString());
                                                 gComprobanteInfo.UUID = string.Format("{0}-{1}", var_UUID, i.ToString());
                                             }
-                                            var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones",
+                                            var msgError = SatDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, headerImpTrasladosTableName, headerImpRetencionesTableName,
                                                                        gComprobanteSATEncHT, gComprobanteSATEncDT, gImpuestoProductoHT, componentePagos10HT, componentePagosDoctoHT, componentePagosImpuestosHT, componentesPagosRetenciones, componentesPagosTraslado, ref eSatRow, complementoPagos10, lstcomplementoRecibosNomina12,
                                                                        recibosNominaHT, cmpCFDi32, lstcomplementoRecibosNomina[i], comercioExteriorList, gComercioExteriorHT,
                                                                        gComercioExteriorMercanciaHT, gMercanciaDescripcionEspecificaHT);
