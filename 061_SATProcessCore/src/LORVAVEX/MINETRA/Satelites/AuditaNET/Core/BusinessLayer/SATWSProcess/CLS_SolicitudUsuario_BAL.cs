@@ -221,8 +221,9 @@ public class CLS_SolicitudUsuario_BAL
                     if (Metadatos > 0)
                     {
                         // Integer arithmetic, so the result is truncated. For example, 37 imported
-                        // out of 40 gives 3700 / 40 = 92, not 92.5.
-                        dr["Avance"] = (Metadatos * 100) / Convert.ToInt32(dr["TotalComprobantes"]);
+                        // out of 40 gives 3700 / 40 = 92, not 92.5. As in PorcentajeAvance, a
+                        // request that expects zero invoices counts as complete.
+                        dr["Avance"] = Convert.ToInt32(dr["TotalComprobantes"]) == 0 ? 100 : (Metadatos * 100) / Convert.ToInt32(dr["TotalComprobantes"]);
                     }
                     else
                     {
