@@ -288,8 +288,8 @@ namespace AuditaNET.Classes
                                 #region Segunda Parte - Destino
 
                                 #region Obteniendo los nombres de las tablas
-                                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
-                                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
+                                string headerImpTrasladosTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
+                                string headerImpRetencionesTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
                                 String gComprobanteHeaderTblName = gMaestraDAl.GetHeaderTableName("gComprobanteSATENC");
                                 String gComprobanteDetailTblName = gMaestraDAl.GetDetailTableName("gComprobanteSATENC");
                                 String ComplementosPagosTableName = gMaestraDAl.GetHeaderTableName("ComplementosPagosPagoSAT");
@@ -427,8 +427,8 @@ namespace AuditaNET.Classes
                                     result = gMaestraSAT_DAL1.Save2
                                     (gMaestra, gCom,
                                     impTrasladosObjList, impRetencionesObjList,
-                                    "Aud_ImpuestosTraslados",
-                                    "Aud_ImpuestosRetenciones",
+                                    headerImpTrasladosTableName,
+                                    headerImpRetencionesTableName,
                                     gComprobanteHeaderTblName, gComprobanteDetailTblName,
                                     ImpuestoProductoTableName,
                                     ComplementosPagosTableName,
@@ -477,8 +477,8 @@ namespace AuditaNET.Classes
                                             result = gMaestraSAT_DAL1.Save2
                                             (gMaestra, gCom,
                                             impTrasladosObjList, impRetencionesObjList,
-                                            "Aud_ImpuestosTraslados",
-                                            "Aud_ImpuestosRetenciones",
+                                            headerImpTrasladosTableName,
+                                            headerImpRetencionesTableName,
                                             gComprobanteHeaderTblName, gComprobanteDetailTblName,
                                             ImpuestoProductoTableName,
                                             ComplementosPagosTableName,
@@ -517,8 +517,8 @@ namespace AuditaNET.Classes
                                             result = gMaestraSAT_DAL1.Save2
                                             (gMaestra, gCom,
                                             impTrasladosObjList, impRetencionesObjList,
-                                            "Aud_ImpuestosTraslados",
-                                            "Aud_ImpuestosRetenciones",
+                                            headerImpTrasladosTableName,
+                                            headerImpRetencionesTableName,
                                             gComprobanteHeaderTblName, gComprobanteDetailTblName,
                                             ImpuestoProductoTableName,
                                             ComplementosPagosTableName,
@@ -553,8 +553,8 @@ namespace AuditaNET.Classes
                                             result = gMaestraSAT_DAL1.Save2
                                             (gMaestra, gCom,
                                             impTrasladosObjList, impRetencionesObjList,
-                                            "Aud_ImpuestosTraslados",
-                                            "Aud_ImpuestosRetenciones",
+                                            headerImpTrasladosTableName,
+                                            headerImpRetencionesTableName,
                                             gComprobanteHeaderTblName, gComprobanteDetailTblName,
                                             ImpuestoProductoTableName,
                                             ComplementosPagosTableName,

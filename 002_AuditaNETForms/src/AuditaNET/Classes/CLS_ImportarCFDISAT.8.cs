@@ -90,10 +90,9 @@ namespace AuditaNET.Classes
                     ImportEmployeeConcept = WSSolicitudInfo.ImportEmployesProduct
                 };
 
-                // These two lookups discard their results; the literal table names are what get
-                // passed to Save2 further down.
-                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
-                gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
+                // These two lookups resolve the tax tables that get passed to Save2 further down.
+                string headerImpTrasladosTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosTraslados");
+                string headerImpRetencionesTableName = gMaestraDAl.GetHeaderTableName("Aud_ImpuestosRetenciones");
                 var tbl_ComprobanteSATENC = gMaestraDAl.GetHeaderTableName("gComprobanteSATENC");
                 var tbl_ComprobanteSATENCDetail = gMaestraDAl.GetDetailTableName("gComprobanteSATENC");
                 var tbl_PagoSAT = gMaestraDAl.GetHeaderTableName("ComplementosPagosPagoSAT");
@@ -398,7 +397,7 @@ namespace AuditaNET.Classes
                                     if (PagosLista.Count == 0 && nominaEntityList.Count == 0 && nominaCFDIEntityList.Count == 0)
                                     {
                                         var resultadoMessage = gMaestraDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladadosInfoList, impuestosRetenidosInfoList,
-                                    "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
+                                    headerImpTrasladosTableName, headerImpRetencionesTableName, tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
                                     tbl_PagoSAT, tbl_DoctoRelaSAT, tbl_PagosImpSAT, tbl_PagosRetenidosSAT, tbl_PagosTrasladosSAT, ref idgMaestra, PagosLista, nominaEntityList, tbl_ComprobanteSATNomina, comprobante32x, nominaCFDIEntity, comExtInfoList,
                                         tbl_CompExteriorSAT, tbl_CompExteriorMercanciaSAT, tbl_CompExteriorMercanciaDescEspecificaSAT, addendaNumOrdenInfo, tbl_AddendaNumOrdenSAT, valesDeDespensaInfo, tbl_ValesdeDespensaSAT,
                                         tbl_ValesdeDespensaSATDetail, estadoDeCuentaCombustibleInfo, tbl_EstadoDeCuentaCombustibleSAT);
@@ -429,7 +428,7 @@ namespace AuditaNET.Classes
                                                     gComprobanteInfo.UUID = string.Format("{0}-{1}", uuidOriginal, i.ToString());
                                                 }
                                                 var resultado = gMaestraDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladadosInfoList, impuestosRetenidosInfoList,
-                                                "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
+                                                headerImpTrasladosTableName, headerImpRetencionesTableName, tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
                                                 tbl_PagoSAT, tbl_DoctoRelaSAT, tbl_PagosImpSAT, tbl_PagosRetenidosSAT, tbl_PagosTrasladosSAT, ref idgMaestra, PagosListaX, nominaEntityList, tbl_ComprobanteSATNomina, comprobante32x, nominaCFDIEntity, comExtInfoList,
                                         tbl_CompExteriorSAT, tbl_CompExteriorMercanciaSAT, tbl_CompExteriorMercanciaDescEspecificaSAT, null, "", null, "", "", null, "");
                                                 if (!string.IsNullOrEmpty(resultado))
@@ -458,7 +457,7 @@ namespace AuditaNET.Classes
                                                     gComprobanteInfo.UUID = string.Format("{0}-{1}", uuidOriginal, i.ToString());
                                                 }
                                                 var resultado = gMaestraDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladadosInfoList, impuestosRetenidosInfoList,
-                                                "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
+                                                headerImpTrasladosTableName, headerImpRetencionesTableName, tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
                                                 tbl_PagoSAT, tbl_DoctoRelaSAT, tbl_PagosImpSAT, tbl_PagosRetenidosSAT, tbl_PagosTrasladosSAT, ref idgMaestra, PagosLista, nominaEntityList2x, tbl_ComprobanteSATNomina, comprobante32x, nominaCFDIEntity, comExtInfoList,
                                         tbl_CompExteriorSAT, tbl_CompExteriorMercanciaSAT, tbl_CompExteriorMercanciaDescEspecificaSAT, null, "", null, "", "", null, "");
                                                 if (!string.IsNullOrEmpty(resultado))
@@ -487,7 +486,7 @@ namespace AuditaNET.Classes
                                                     gComprobanteInfo.UUID = string.Format("{0}-{1}", uuidOriginal, i.ToString());
                                                 }
                                                 var resultadoMessage = gMaestraDAL.Save2(gMaestraInfo, gComprobanteInfo, impuestosTrasladadosInfoList, impuestosRetenidosInfoList,
-                                                "Aud_ImpuestosTraslados", "Aud_ImpuestosRetenciones", tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
+                                                headerImpTrasladosTableName, headerImpRetencionesTableName, tbl_ComprobanteSATENC, tbl_ComprobanteSATENCDetail, tbl_ImpuestoProducto,
                                                 tbl_PagoSAT, tbl_DoctoRelaSAT, tbl_PagosImpSAT, tbl_PagosRetenidosSAT, tbl_PagosTrasladosSAT, ref idgMaestra, PagosLista, nominaEntityList, tbl_ComprobanteSATNomina, comprobante32x, nominaCFDIEntityList[i], comExtInfoList,
                                         tbl_CompExteriorSAT, tbl_CompExteriorMercanciaSAT, tbl_CompExteriorMercanciaDescEspecificaSAT, null, "", null, "", "", null, "");
                                                 if (!string.IsNullOrEmpty(resultadoMessage))
