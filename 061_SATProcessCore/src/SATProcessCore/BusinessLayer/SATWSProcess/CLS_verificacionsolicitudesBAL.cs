@@ -354,7 +354,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 {
                     Idsolicitud = _solicitudinfosolicitudinfosolicitudinfo.IdSolicitud,
                     IdSolicitudUsuario = _solicitudinfosolicitudinfosolicitudinfo.IdSolicitudUsuario,
-                    Accion = Acciones.ReintentarDescarga,
+                    Accion = Acciones.ReintentarImportacion,
                     EstatusA = ConvertToEstatusAuditaNet(estatusA),
                     EstatusN = ConvertToEstatusAuditaNet(estatusN),
                     Resultado = "Importando",
@@ -443,8 +443,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 if (Dia > 0)
                 {
                     // With a span of exactly 1 day, Dia stays 1. Example: 1st to 9th is 8 days, so
-                    // Dia is 4; the first half runs to the 5th and the second from the 6th to the
-                    // 9th.
+                    // Dia is 4; the first half runs to the 5th and the second from one second
+                    // later to the 9th.
                     if (Dia >= 2)
                     {
                         Dia = Dia / 2;
@@ -459,9 +459,9 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                         else
                         {
 
-                            // The second half starts one day after the first half ends, so no
-                            // moment falls in both requests.
-                            nuevaFechaInicial = Convert.ToDateTime(nuevaFechaFinal.AddDays(+1).ToString("s")); // + el dia 
+                            // The second half starts one second after the first half ends, so no
+                            // moment falls in both requests and none is left out.
+                            nuevaFechaInicial = Convert.ToDateTime(nuevaFechaFinal.AddSeconds(1).ToString("s"));
                             nuevaFechaFinal = Convert.ToDateTime(FechaF);
 
                         }
@@ -566,6 +566,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
                     case SolicitudSAT.Status.Recuperacion:
                         return SolicitudSAT.Status.Recuperacion;
+                    case SolicitudSAT.Status.RecuperacionFallida:
+                        return SolicitudSAT.Status.RecuperacionFallida;
                     case SolicitudSAT.Status.Descargada:
                         return SolicitudSAT.Status.Descargada;
                     case SolicitudSAT.Status.NoRespondida:
