@@ -85,6 +85,31 @@ namespace AuditaNETCore.Tests
             Assert.Equal(new[] { 1, 0, 2 }, new[] { 0, 1, 2 }.Select(i => Convert.ToInt32(places.Rows[i][0])).ToArray());
         }
 
+        [Fact]
+        public void AMetadataFileKeepsItsRowsAndNamesWhateverItsLineEndings()
+        {
+            string header = "Uuid~RfcEmisor~NombreEmisor~RfcReceptor~NombreReceptor~RfcPac~FechaEmision~FechaCertificacionSat~Monto~EfectoComprobante~Estatus~FechaCancelacion";
+            string row1 = Uuid('1') + "~AAA010101AAA~ACME~AAA0101010001~Yo~PAC0101010001~2024-01-10 09:00:00~2024-01-10 09:05:00~100~I~1~";
+            string row2 = Uuid('2') + "~BBB010101BBB~Otra~AAA0101010001~Yo~PAC0101010001~2024-01-11 09:00:00~2024-01-11 09:05:00~200~I~1~";
+            string lf = Path.GetTempFileName(), crlf = Path.GetTempFileName();
+            try
+            {
+                // a file with LF endings only, and a CRLF file whose issuer name is broken by a bare LF
+                File.WriteAllText(lf, header + "\n" + row1 + "\n" + row2 + "\n");
+                File.WriteAllText(crlf, header + "\r\n" + row1.Replace("~ACME~", "~AC\nME~") + "\r\n");
+
+                var fromLf = new CLS_AnalisisMetadatos(cs).FileToTable(lf);
+                Assert.Equal(new[] { Uuid('1'), Uuid('2') }, fromLf.Rows.Cast<System.Data.DataRow>().Select(r => r["UUID"].ToString().Trim()).Where(u => u.Length > 0).ToArray());
+                var fromCrlf = new CLS_AnalisisMetadatos(cs).FileToTable(crlf);
+                Assert.Equal("ACME", fromCrlf.Rows[0]["NombreEmisor"]);
+            }
+            finally
+            {
+                File.Delete(lf);
+                File.Delete(crlf);
+            }
+        }
+
         private void Insert(string table, int numDoc, string uuid, string fecha, string emisor, string receptor)
         {
             string columns = table == "Metadatos" ? "NUM_DOC, UUID, FechaEmision, RFCEmisor, RfcReceptor" : "Num_Doc, UUIDSAT, FechaFacturacionSAT, RFCEmisorSAT, RFCReceptorSAT";
