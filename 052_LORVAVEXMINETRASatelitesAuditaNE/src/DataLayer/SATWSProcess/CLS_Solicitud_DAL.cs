@@ -106,9 +106,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     HeaderData.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("FechaFinal", SolicitudInfo.FechaFinal.ToString(), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.OnlyDate));
 
                     HeaderData.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("RFCSolicitante", SolicitudInfo.RFCSolicitante, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
-                    // RFCEmisor is sent here with the Integer field type, while Insert sends it as
-                    // Text.
-                    HeaderData.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("RFCEmisor", SolicitudInfo.RFCEmisor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Integer));
+                    HeaderData.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("RFCEmisor", SolicitudInfo.RFCEmisor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
                     HeaderData.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("RFCReceptor", SolicitudInfo.RFCReceptor, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
 
                     HeaderData.Add(new CoreFoundation.Common.DataLayer.CLS_FieldValues("TipoSolicitud", SolicitudInfo.TipoSolicitud, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text));
