@@ -786,13 +786,13 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     // The lookup tries IdSolicitud first and falls back to IdSolicitudUsuario only
                     // when no row has that IdSolicitud. One string can therefore match either kind
                     // of id, and the IdSolicitud match always wins.
-                    strQuery.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName+ " where IdSolicitud='" + EscapeSql(guid) + "')>0");
+                    strQuery.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName+ " where NUM_DOC>0 AND IdSolicitud='" + EscapeSql(guid) + "')>0");
                     strQuery.AppendLine("begin");
-                    strQuery.AppendLine("   select * from " + HeaderTableName + " where IdSolicitud='" + EscapeSql(guid) + "'"); 
+                    strQuery.AppendLine("   select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscapeSql(guid) + "'"); 
                     strQuery.AppendLine("end");
                     strQuery.AppendLine("else");
                     strQuery.AppendLine("begin");
-                    strQuery.AppendLine("   select * from " + HeaderTableName + " where IdSolicitudUsuario='" + EscapeSql(guid) + "'");
+                    strQuery.AppendLine("   select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitudUsuario='" + EscapeSql(guid) + "'");
                     strQuery.AppendLine("end");
                     var dtResult = SqlHelper.ExecuteDatatable(strQuery.ToString(), ConnectionString, 999);
                     // Only the first returned row is used, so several rows sharing an
@@ -919,13 +919,13 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     // This is the same two-step lookup as GetByIdGenero, but both branches are
                     // restricted to TipoSolicitud 'CFDI'. A Metadatos row with the same id is
                     // never returned here.
-                    sp.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName + " where IdSolicitud='" + EscapeSql(idGenerico) + "' AND TipoSolicitud = 'CFDI')>0");
+                    sp.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscapeSql(idGenerico) + "' AND TipoSolicitud = 'CFDI')>0");
                     sp.AppendLine("begin");
-                    sp.AppendLine("select * from " + HeaderTableName + " where IdSolicitud='" + EscapeSql(idGenerico) + "'  AND TipoSolicitud = 'CFDI'");
+                    sp.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscapeSql(idGenerico) + "'  AND TipoSolicitud = 'CFDI'");
                     sp.AppendLine("end");
                     sp.AppendLine("else");
                     sp.AppendLine("begin");
-                    sp.AppendLine("select * from " + HeaderTableName + " where IdSolicitudUsuario='" + EscapeSql(idGenerico) + "' AND TipoSolicitud = 'CFDI'");
+                    sp.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitudUsuario='" + EscapeSql(idGenerico) + "' AND TipoSolicitud = 'CFDI'");
                     sp.AppendLine("end");
                     var dtResult = SqlHelper.ExecuteDatatable(sp.ToString(), ConnectionString, 999);
                     if (dtResult != null && dtResult.Rows.Count > 0)
@@ -984,13 +984,13 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     // This lookup is built from this instance's HeaderTableName but runs on
                     // BuildConnection. The book table name must therefore be the same in both
                     // databases.
-                    sp.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName + " where IdSolicitud='" + EscapeSql(idGenerico) + "')>0");
+                    sp.AppendLine("if(select count(NUM_DOC) from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscapeSql(idGenerico) + "')>0");
                     sp.AppendLine("begin");
-                    sp.AppendLine("select * from " + HeaderTableName + " where IdSolicitud='" + EscapeSql(idGenerico) + "'");
+                    sp.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitud='" + EscapeSql(idGenerico) + "'");
                     sp.AppendLine("end");
                     sp.AppendLine("else");
                     sp.AppendLine("begin");
-                    sp.AppendLine("select * from " + HeaderTableName + " where IdSolicitudUsuario='" + EscapeSql(idGenerico) + "'");
+                    sp.AppendLine("select * from " + HeaderTableName + " where NUM_DOC>0 AND IdSolicitudUsuario='" + EscapeSql(idGenerico) + "'");
                     sp.AppendLine("end");
 
                     var dtResult = SqlHelper.ExecuteDatatable(sp.ToString(), BuildConnection, 999);
