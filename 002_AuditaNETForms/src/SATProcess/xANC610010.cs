@@ -107,8 +107,9 @@ namespace AuditaNET.Forms.SATProcess
                 // Rewrites the file so that only CRLF ends a record. Any LF not preceded by CR is
                 // removed, so a field that wraps onto a new line is joined back before ReadLine
                 // splits the file. A file with LF endings only is read as it is.
-                if (File.ReadAllText(path).Contains("\r\n"))
-                    File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"(?<!\r)\n", ""));
+                string contenido = File.ReadAllText(path);
+                if (contenido.Contains("\r\n"))
+                    File.WriteAllText(path, Regex.Replace(contenido, @"(?<!\r)\n", ""));
                 StreamReader sr = new StreamReader(path);
                 DataRow row;
                 string line;

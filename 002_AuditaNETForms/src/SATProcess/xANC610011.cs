@@ -92,8 +92,9 @@ namespace AuditaNET.Forms.SATProcess
                 // not preceded by a carriage return and removes it. This leaves CRLF as the only
                 // line break the reader splits records on. A file with LF endings only is read as
                 // it is.
-                if (File.ReadAllText(path).Contains("\r\n"))
-                    File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"(?<!\r)\n", ""));
+                string contenido = File.ReadAllText(path);
+                if (contenido.Contains("\r\n"))
+                    File.WriteAllText(path, Regex.Replace(contenido, @"(?<!\r)\n", ""));
                 StreamReader objReader = new StreamReader(path);
                 DataRow newRow;
                 string strLine;

@@ -108,8 +108,9 @@ namespace AuditaNET.Forms.SATProcess
                 // rewritten in place. A record broken by a bare line feed therefore becomes one
                 // physical line, and the source file on disk is changed for good. A file with LF
                 // endings only is read as it is.
-                if (System.IO.File.ReadAllText(path).Contains("\r\n"))
-                    System.IO.File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(System.IO.File.ReadAllText(path), @"(?<!\r)\n", ""));
+                string contenido = System.IO.File.ReadAllText(path);
+                if (contenido.Contains("\r\n"))
+                    System.IO.File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(contenido, @"(?<!\r)\n", ""));
                 sr = new StreamReader(path);
                 line = string.Empty;
                 int i = 1;

@@ -75,8 +75,9 @@ namespace AuditaNET.Forms.SATWSProcess
                 // Rewrites the file in place before reading it, so a line break without a
                 // preceding carriage return no longer splits a record. Only "\r\n" is then taken
                 // as the record separator.
-                if (File.ReadAllText(path).Contains("\r\n"))
-                    File.WriteAllText(path, Regex.Replace(File.ReadAllText(path), @"(?<!\r)\n", ""));
+                string contenido = File.ReadAllText(path);
+                if (contenido.Contains("\r\n"))
+                    File.WriteAllText(path, Regex.Replace(contenido, @"(?<!\r)\n", ""));
                 StreamReader readerArchivo = new StreamReader(path);
                 DataRow row;
                 string text = string.Empty;

@@ -1670,8 +1670,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                         // Same line-joining rewrite as LoadFile, applied to the demo config before
                         // it is read.
-                        if (File.ReadAllText(Archivo).Contains("\r\n"))
-                            File.WriteAllText(Archivo, Regex.Replace(File.ReadAllText(Archivo), @"(?<!\r)\n", ""));
+                        string contenido = File.ReadAllText(Archivo);
+                        if (contenido.Contains("\r\n"))
+                            File.WriteAllText(Archivo, Regex.Replace(contenido, @"(?<!\r)\n", ""));
                         using (StreamReader file = new StreamReader(Archivo))
                         {
                             DataRow rCatalogo;

@@ -784,8 +784,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             { CargarEstructuraTabla(dtMetadataSAT); }
 
             //Validacion de que si exista el formato de salto de linea del Se esperaba
-            if (File.ReadAllText(path).Contains("\r\n"))
-                File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(path), @"(?<!\r)\n", ""));
+            string contenido = File.ReadAllText(path);
+            if (contenido.Contains("\r\n"))
+                File.WriteAllText(path, System.Text.RegularExpressions.Regex.Replace(contenido, @"(?<!\r)\n", ""));
             using (StreamReader archivo = new StreamReader(path))
             {
 
@@ -1587,8 +1588,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                         }
 
                         // Same line-break cleanup as LoadFile, rewritten on disk before reading.
-                        if (File.ReadAllText(Archivo).Contains("\r\n"))
-                            File.WriteAllText(Archivo, System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Archivo), @"(?<!\r)\n", ""));
+                        string contenido = File.ReadAllText(Archivo);
+                        if (contenido.Contains("\r\n"))
+                            File.WriteAllText(Archivo, System.Text.RegularExpressions.Regex.Replace(contenido, @"(?<!\r)\n", ""));
                         using (StreamReader archivo = new StreamReader(Archivo))
                         {
                             DataRow dRow;
