@@ -49,7 +49,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
         {
             try
             {
-                DataTable datos = SqlHelper.ExecuteDatatable(string.Format("SELECT * FROM {0} WHERE estatus = '{1}';", HeaderTableName, estatus), ConnectionString);
+                DataTable datos = SqlHelper.ExecuteDatatable(string.Format("SELECT * FROM {0} WHERE estatus = '{1}';", HeaderTableName, (int)estatus), ConnectionString);
                 if (datos != null && datos.Rows.Count > 0)
                 {
                     return GetEntityObject(datos.Rows[0]);
@@ -149,11 +149,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 sqlDat.AppendLine("begin");
                 sqlDat.AppendLine("select @prioridad=prioridad from " + this.HeaderTableName + " WHERE estatus=@estatus and accion=@accion");
                 sqlDat.AppendLine("set @prioridad=@prioridad+1");
-                sqlDat.AppendLine("select estatus,estatusN,accion,resultado,prioridad,intentos from " + this.HeaderTableName + " where estatus=@estatus and prioridad=@prioridad");
+                sqlDat.AppendLine("select NUM_DOC,estatus,estatusN,accion,resultado,prioridad,intentos from " + this.HeaderTableName + " where estatus=@estatus and prioridad=@prioridad");
                 sqlDat.AppendLine("end");
                 sqlDat.AppendLine("else");
                 sqlDat.AppendLine("begin");
-                sqlDat.AppendLine("select estatus,estatusN,accion,resultado,prioridad,intentos from " + this.HeaderTableName + " where @estatus=estatus and @accion=accion");
+                sqlDat.AppendLine("select NUM_DOC,estatus,estatusN,accion,resultado,prioridad,intentos from " + this.HeaderTableName + " where @estatus=estatus and @accion=accion");
                 sqlDat.AppendLine("end");
                 sqlDat.AppendLine("end");
                 sqlDat.AppendLine("else");
@@ -179,8 +179,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             try
             {
                 // NUM_DOC > 0 leaves out rows soft-deleted by Delete. The enum is written as its
-                // integer value here, while the lookup by status string above formats it with the
-                // enum's default ToString.
+                // integer value here, as in the lookup by status above.
                 DataTable datos = SqlHelper.ExecuteDatatable(string.Format("SELECT * FROM {0} WHERE NUM_DOC > 0 AND estatus = {1}", HeaderTableName, (int)estatusA), ConnectionString,999);
                 if (datos != null && datos.Rows.Count > 0)
                 {
