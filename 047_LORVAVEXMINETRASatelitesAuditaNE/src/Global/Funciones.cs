@@ -65,9 +65,10 @@ namespace Global
         public static string GenerateId()
         {
             // Sleeping 1 ms moves the clock forward, so back-to-back calls on one thread get a
-            // different millisecond for both the seed and the timestamp suffix.
+            // different millisecond for the timestamp suffix; the seed does not come from the
+            // clock, so calls on two threads in the same millisecond get different letters.
             System.Threading.Thread.Sleep(1);
-            Random rnd = new Random(DateTime.Now.Millisecond);
+            Random rnd = new Random(Guid.NewGuid().GetHashCode());
 
             return string.Format("{0}{1}{2}{3}",
                 GetRandomLetter(rnd),
@@ -137,11 +138,12 @@ namespace Global
                 if (!EventLog.SourceExists("SourceAuditaNet"))
                     EventLog.CreateEventSource("SourceAuditaNet", "LogAuditaNet");
 
-                EventLog oLog = new EventLog("LogAuditaNet");
-
+                using (EventLog oLog = new EventLog("LogAuditaNet"))
+                {
                 oLog.Source = "SourceAuditaNet";
                 oLog.Log = "LogAuditaNet";
                 oLog.WriteEntry(msg, EntryType, EventId);
+                }
 
                 return true;
             }
@@ -351,8 +353,9 @@ namespace Global
         {
             try
             {
-                ManagementObjectSearcher  oMgt = new ManagementObjectSearcher(string.Format("Select * From Win32_process Where ProcessID = {0}", ProcessId));
-                ManagementObjectCollection ret = oMgt.Get();
+                using (ManagementObjectSearcher  oMgt = new ManagementObjectSearcher(string.Format("Select * From Win32_process Where ProcessID = {0}", ProcessId)))
+                using (ManagementObjectCollection ret = oMgt.Get())
+                {
 
                 if (ret.Count <= 0) return null;
 
@@ -371,6 +374,7 @@ namespace Global
                 }
 
                 return null;
+                }
             }
             catch (Exception exp)
             {
