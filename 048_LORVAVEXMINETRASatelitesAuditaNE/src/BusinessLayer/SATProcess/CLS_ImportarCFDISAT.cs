@@ -35,7 +35,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
       CLS_EstadoDeCuentaCombustibleInfo _estadoDeCta = new CLS_EstadoDeCuentaCombustibleInfo();
       string str1 = XMLFile_;
       string options1 = this.ShowFormTest("Overwite");
-      options1 = this.ShowFormTest();
       if (string.IsNullOrEmpty(options1))
         return;
       // The options string comes from GenericButton_Click as "file|logFolder|Messages|Log".
@@ -137,14 +136,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
               }
               else
               {
-                // A load failure is swallowed and leaves the empty 3.2 object created above.
-                // GetXMLInfo and the later steps then work on that empty object.
+                // A load failure is passed on to the outer catch, so the empty 3.2 object created
+                // above is never processed or saved.
                 try
                 {
                   objC_2 = global::LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(path);
                 }
                 catch
                 {
+                  throw;
                 }
                 cLsGmaestraInfo1 = isValid.GetXMLInfo(cLsGmaestraInfo1, objC_2, bitacoraInfo);
                 isValid.SetImpuestoISH(ref cLsGmaestraInfo1, objC_2);
@@ -491,9 +491,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
       checkBox2.Text = "Guardar mensajes durante el proceso [Ruta de Log]";
       form1.Controls.Add((Control) checkBox2);
       int num = (int) form1.ShowDialog();
-      // Controls can still be read after ShowDialog returns, because the form is not disposed
-      // until later.
-      return form1.Controls["ResultLabel"].Text;
+      // Controls can still be read after ShowDialog returns, because the form is disposed only
+      // after the text is taken.
+      string result = form1.Controls["ResultLabel"].Text;
+      form1.Dispose();
+      return result;
     }
 
     private void GenericTextBox_DoubleClick(object sender, EventArgs e)
