@@ -278,9 +278,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 checkFormato = 11;
                 Load_ACuentaTerceros_40(cfdi40, IdMaestra);
                 checkFormato = 12;
-                // Complemento is read without a null check; an invoice with no complement throws
-                // here and rolls back the whole load.
-                LoadImpuestoLocales(cfdi40.Complemento.Any.ToList(), IdMaestra);
+                // Local taxes are optional; an invoice with no complement, or a complement with no
+                // child elements, skips this step.
+                if (cfdi40.Complemento != null && cfdi40.Complemento.Any != null)
+                    LoadImpuestoLocales(cfdi40.Complemento.Any.ToList(), IdMaestra);
                 checkFormato = 13;
 
                 // Origen is taken from the last gMaestra row, assumed to be the one just added for
