@@ -264,7 +264,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                                 if (columnIndex >= columnsTXT.Length) break;
 
-                                restart = !restart && jumps > 0;
+                                restart = restart || jumps > 0;
                                 metadatas.FindAll(x => x.Campo > MetadataInfo.ColumnName.RfcReceptor).ForEach(x => x.FoundIndex += jumps);
                                 jumps = 0;
 
@@ -287,7 +287,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                                 if (columnIndex >= columnsTXT.Length) break;
 
-                                restart = !restart && jumps > 0;
+                                restart = restart || jumps > 0;
                                 metadatas.FindAll(x => x.Campo > MetadataInfo.ColumnName.RfcPac).ForEach(x => x.FoundIndex += jumps);
                                 jumps = 0;
 
@@ -328,12 +328,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                             default:
                                 break;
                         }
+                    }
 
-                        if (restart)
-                        {
-                            restart = false;
-                            metadatas = MetadataInfo.GetDefaultConfig();
-                        }
+                    if (restart)
+                    {
+                        restart = false;
+                        metadatas = MetadataInfo.GetDefaultConfig();
                     }
 
                     TablaTemporal.Rows.Add(dr);
@@ -451,14 +451,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 var folderDir = pathZip.Replace(filename, "");
                 if (!Directory.Exists(folderDir)) { Directory.CreateDirectory(folderDir); }
                 Log("Extrayendo archivo...");
+                List<string> files = new List<string>();
                 using (Ionic.Zip.ZipFile zip = Ionic.Zip.ZipFile.Read(pathZip))
                 {
                     zip.ExtractAll(folderDir, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently);
+                    foreach (Ionic.Zip.ZipEntry entry in zip)
+                        if (!entry.IsDirectory && entry.FileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
+                            files.Add(Path.Combine(folderDir, entry.FileName));
                     zip.Dispose();
                 }
                 Log("Leyendo contenido de los archivos...");
 
-                string[] files = Directory.GetFiles(folderDir, "*.txt");
+                TablaTemporal.Rows.Clear();
                 foreach (string s in files)
                 {
                     FileToTable(s);
