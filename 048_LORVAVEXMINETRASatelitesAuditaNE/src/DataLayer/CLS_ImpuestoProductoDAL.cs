@@ -94,7 +94,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                     {
                                         if (comprobanteConcepto.Impuestos.Traslados != null || comprobanteConcepto.Impuestos.Retenciones != null)
                                         {
-                                            if (comprobanteConcepto.Impuestos.Traslados.Count > 0 || comprobanteConcepto.Impuestos.Retenciones.Count > 0)
+                                            if ((comprobanteConcepto.Impuestos.Traslados != null && comprobanteConcepto.Impuestos.Traslados.Count > 0) || (comprobanteConcepto.Impuestos.Retenciones != null && comprobanteConcepto.Impuestos.Retenciones.Count > 0))
                                             {
                                                 Object dataHead = SqlHelper.ExecuteScalar(string.Format("select Det.iddet from {0} Det left outer join {1} Enc on (Enc.Num_Doc = Det.Num_doc) where Enc.{2} = {3} and Det.{4} = '{5}' and Det.{6} = '{7}' and Det.{8} = {9} and Det.{10} = {11} and enc.num_doc > 0", TablaOrigen, TablaDestino, "IdgMaestraSAT", ID, "noIdentificacion", EscapeSql(comprobanteConcepto.NoIdentificacion), "Descripcion", EscapeSql(comprobanteConcepto.Descripcion), "Cantidad", comprobanteConcepto.Cantidad, "Importe", comprobanteConcepto.Importe), this.ConnectionString);
                                                 int IdDet = 0;
@@ -193,6 +193,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESS", IntValue = ii });
                         }
                     }
+                    if (dtEncAux.Rows.Count > 0)
+                    {
+                        Conseactual = Conse;
+                        DAL.GetFolio(this.BookName, Conseactual);
+                        InsertBulk(dtEncAux, headerTableName);
+                    }
                 }
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
@@ -288,12 +294,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                     {
                                         if (comprobanteConcepto.Impuestos.Traslados != null || comprobanteConcepto.Impuestos.Retenciones != null)
                                         {
-                                            if (comprobanteConcepto.Impuestos.Traslados.Count > 0 || comprobanteConcepto.Impuestos.Retenciones.Count > 0)
+                                            if ((comprobanteConcepto.Impuestos.Traslados != null && comprobanteConcepto.Impuestos.Traslados.Count > 0) || (comprobanteConcepto.Impuestos.Retenciones != null && comprobanteConcepto.Impuestos.Retenciones.Count > 0))
                                             {
 
                                                 if (string.Compare(comprobanteConcepto.NoIdentificacion, doc.dtDet.Rows[part]["noIdentificacion"].ToString().Trim(), true) != 0)
                                                 {
-                                                    ii++;
+                                                    part++;
                                                 }
                                                 else
                                                 {
@@ -379,6 +385,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             if (count == buffer - 1 || (ii == dt.Rows.Count - 1))
                             {
                                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "MESSAGE", StrValue = "Ejecutando Insersiones..." });
+                                sb.AppendLine(string.Format(@"update {0} set [Actualizado] = 1 where num_doc = {1};", "gMaestraSAT", ID));
                                 EjecutaInserciones(sb);
                                 sb = new StringBuilder();
                                 count = 0;
@@ -390,6 +397,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = @"UPDATEROW", BoolValue = true, Obj = rw });
                             CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESS", IntValue = ii });
                         }
+                    }
+                    if (sb.Length > 0)
+                    {
+                        EjecutaInserciones(sb);
                     }
                 }
 
@@ -466,7 +477,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             part++;
                                             continue;
                                         }
-                                        if (comprobanteConcepto.Impuestos.Traslados.Count <= 0 && comprobanteConcepto.Impuestos.Retenciones.Count <= 0)
+                                        if ((comprobanteConcepto.Impuestos.Traslados == null || comprobanteConcepto.Impuestos.Traslados.Count <= 0) && (comprobanteConcepto.Impuestos.Retenciones == null || comprobanteConcepto.Impuestos.Retenciones.Count <= 0))
                                         {
                                             part++;
                                             continue;
@@ -607,6 +618,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         sbBulkaux.AppendLine("   set @NextFolio = @NextFolio + 1;");
                                         sbBulkIva.AppendLine(sbBulkaux.ToString());
                                     }
+                                    if (cgd.Impuestos.Retenciones != null)
                                     foreach (var Rt in cgd.Impuestos.Retenciones)
                                     {
                                         StringBuilder sbBulkaux = new StringBuilder();
@@ -737,6 +749,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sbQuery.AppendLine("end try");
             sbQuery.AppendLine("begin catch");
             sbQuery.AppendLine("rollback tran;");
+            sbQuery.AppendLine("declare @ErrMsg nvarchar(4000);");
+            sbQuery.AppendLine("select @ErrMsg = ERROR_MESSAGE();");
+            sbQuery.AppendLine("raiserror(@ErrMsg, 16, 1);");
             sbQuery.AppendLine("end catch");
 
             if (!string.IsNullOrEmpty(sbQuery.ToString()))
@@ -915,7 +930,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                     {
                                         if (comprobanteConcepto.Impuestos.Traslados != null || comprobanteConcepto.Impuestos.Retenciones != null)
                                         {
-                                            if (comprobanteConcepto.Impuestos.Traslados.Count > 0 || comprobanteConcepto.Impuestos.Retenciones.Count > 0)
+                                            if ((comprobanteConcepto.Impuestos.Traslados != null && comprobanteConcepto.Impuestos.Traslados.Count > 0) || (comprobanteConcepto.Impuestos.Retenciones != null && comprobanteConcepto.Impuestos.Retenciones.Count > 0))
                                             {
                                                 Object dataHead = SqlHelper.ExecuteScalar(string.Format("select Det.iddet from {0} Det left outer join {1} Enc on (Enc.Num_Doc = Det.Num_doc) where Enc.{2} = {3} and Det.{4} = '{5}' and Det.{6} = '{7}' and Det.{8} = {9} and Det.{10} = {11} and enc.num_doc > 0", TablaOrigen, TablaDestino, "IdgMaestraSAT", ID, "noIdentificacion", EscapeSql(comprobanteConcepto.NoIdentificacion), "Descripcion", EscapeSql(comprobanteConcepto.Descripcion), "Cantidad", comprobanteConcepto.Cantidad, "Importe", comprobanteConcepto.Importe), this.ConnectionString);
                                                 int IdDet = 0;
@@ -964,7 +979,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     }
                                                     if (comprobanteConcepto.Impuestos.Retenciones != null && comprobanteConcepto.Impuestos.Retenciones.Count > 0)
                                                     {
-                                                        if (0 < comprobanteConcepto.Impuestos.Traslados.Count)
+                                                        if (0 == comprobanteConcepto.Impuestos.Retenciones.Count)
                                                         {
                                                             if (!errores.Contains("Impuestos Retenidos Importados"))
                                                             {
@@ -1024,7 +1039,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         catch (Exception ex)
                         {
                             errores += ex.Message;
-                            CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = @"UPDATEROW", BoolValue = true, Obj = null, MssgGral = errores });
+                            CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = @"UPDATEROW", BoolValue = true, Obj = dt.Rows[ii], MssgGral = errores });
                             CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESS", IntValue = ii });
                         }
                     }
@@ -1161,7 +1176,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                             part++;
                                             continue;
                                         }
-                                        if (comprobanteConcepto.Impuestos.Traslados.Count <= 0 && comprobanteConcepto.Impuestos.Retenciones.Count <= 0)
+                                        if ((comprobanteConcepto.Impuestos.Traslados == null || comprobanteConcepto.Impuestos.Traslados.Count <= 0) && (comprobanteConcepto.Impuestos.Retenciones == null || comprobanteConcepto.Impuestos.Retenciones.Count <= 0))
                                         {
                                             part++;
                                             continue;
@@ -1305,6 +1320,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         sbBulkaux.AppendLine("   set @NextFolio = @NextFolio + 1;");
                                         sbBulkIva.AppendLine(sbBulkaux.ToString());
                                     }
+                                    if (cgd.Impuestos.Retenciones != null)
                                     foreach (var Rt in cgd.Impuestos.Retenciones)
                                     {
                                         StringBuilder sbBulkaux = new StringBuilder();
