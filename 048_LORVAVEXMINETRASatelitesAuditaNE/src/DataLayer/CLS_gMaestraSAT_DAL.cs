@@ -41,10 +41,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
       try
       {
         // Get current ident of the TABLE
-        Object obj = SqlHelper.ExecuteScalar(string.Format(@"SELECT IDENT_CURRENT ('{0}') AS Current_Identity;", (BookName ?? string.Empty).Replace("'", "''")), connection, transacConnection);
+        Object obj = SqlHelper.ExecuteScalar(string.Format(@"SELECT CASE WHEN (SELECT last_value FROM sys.identity_columns WHERE object_id = OBJECT_ID('{0}')) IS NULL THEN IDENT_SEED ('{0}') - 1 ELSE IDENT_CURRENT ('{0}') END AS Current_Identity;", (BookName ?? string.Empty).Replace("'", "''")), connection, transacConnection);
         // IDENT_CURRENT gives NULL when the name is not a table the caller can see, so that case
         // yields 1, as does an empty name. Otherwise the result is the last identity plus one,
-        // e.g. 41 gives 42.
+        // e.g. 41 gives 42, or the seed when the table has no identity value in use yet.
         Int32 CurrentIdentity = (obj == null || obj == DBNull.Value) ? 1 : Convert.ToInt32(obj) + 1;
         return CurrentIdentity;
       }
