@@ -197,11 +197,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                 // version, is still passed to Save2CP with an empty list.
                                 if (pagosList.Count == 0)
                                 {
-                                    gMaestraSAT_DAL.Save2CP(
+                                    string ErrorMsg = gMaestraSAT_DAL.Save2CP(
                                     gMtInfo, gCPInfo,
                                     gComplementosPagosPagoSAT, gComplementosPagosDoctoRelacionadoSAT,
                                     gComplementosPagosImpuestosSAT, gComplementosPagosRetencionSAT,
                                     gComplementosPagosTrasladoSAT, ref nIDCompl, pagosList);
+                                    if (!string.IsNullOrEmpty(ErrorMsg))
+                                    {
+                                        throw new Exception(ErrorMsg);
+                                    }
                                 }
                                 else
                                 {
@@ -326,9 +330,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                             {
                                 nsPrefix = "";
                             }
-                            // The list is reset for each matching complement element, so only the
-                            // payments of the last such element are returned.
-                            Pagos = new List<CLS_PagoSATInfo>();
+                            // Payments from every matching complement element are collected in
+                            // the same list.
                             CLS_PagoSATInfo pag;
 
                             XmlNodeList nodePagos = null;
@@ -436,13 +439,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                         if (xnImpuesto.HasChildNodes)
                                         {
                                             imps.Retenciones = new List<CLS_Retencion>();
-                                            foreach (XmlNode xnRetencion in xnImpuesto.ChildNodes)
+                                            foreach (XmlNode xnRetencion in ((XmlElement)xnImpuesto).GetElementsByTagName(nsPrefix + "Retencion"))
                                             {
-                                                // This test checks xnImpuesto.Name, the parent node,
-                                                // and not the child being iterated, so a Retencion
-                                                // entry is added only when that parent's name
-                                                // matches.
-                                                if (xnImpuesto.Name == nsPrefix + "Retencion")
+                                                // This test checks the name of the node being
+                                                // iterated, so only Retencion entries are added.
+                                                if (xnRetencion.Name == nsPrefix + "Retencion")
                                                 {
                                                     CLS_RetencionSATInfo ret = new CLS_RetencionSATInfo();
                                                     foreach (XmlAttribute xaRetencion in xnRetencion.Attributes)
@@ -472,11 +473,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                         if (xnImpuesto.HasChildNodes)
                                         {
                                             imps.Traslados = new List<CLS_Traslado>();
-                                            foreach (XmlNode xnTraslado in xnImpuesto.ChildNodes)
+                                            foreach (XmlNode xnTraslado in ((XmlElement)xnImpuesto).GetElementsByTagName(nsPrefix + "Traslado"))
                                             {
                                                 // As with Retencion, the name compared here is that
-                                                // of the parent Impuestos node.
-                                                if (xnImpuesto.Name == nsPrefix + "Traslado")
+                                                // of the node being iterated.
+                                                if (xnTraslado.Name == nsPrefix + "Traslado")
                                                 {
                                                     CLS_TrasladoSATInfo tra = new CLS_TrasladoSATInfo();
                                                     foreach (XmlAttribute xaTraslado in xnTraslado.Attributes)
