@@ -400,8 +400,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                             break;
                                     }
                                 }
-                                // Same rule as Emisor: Receptor is attached only when it has a
-                                // Domicilio with attributes.
+                                ComercioExterior.Receptor = receptorInfo;
+                                // Receptor is attached even without a Domicilio. Its address
+                                // fields are filled below when a Domicilio is present.
                                 foreach (XmlNode domicilio in receptor.ChildNodes)
                                 {
                                     if (domicilio.Name == "cce11:Domicilio")
@@ -1018,9 +1019,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         if (doctoRelacionado.HasChildNodes)
                                         {
                                             ImpuestosInfo.Retenciones = new List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Retencion>();
-                                            foreach (XmlNode Retencion in doctoRelacionado.ChildNodes)
+                                            foreach (XmlNode Retencion in doctoRelacionado.SelectNodes("*/*"))
                                             {
-                                                if ((doctoRelacionado.Name == prefijo + "Retencion"))
+                                                if ((Retencion.Name == prefijo + "Retencion"))
                                                 {
                                                     CLS_RetencionSATInfo RetencionInfo = new CLS_RetencionSATInfo();
                                                     foreach (XmlAttribute attr in Retencion.Attributes)
@@ -1055,9 +1056,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                         if (doctoRelacionado.HasChildNodes)
                                         {
                                             ImpuestosInfo.Traslados = new List<LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Traslado>();
-                                            foreach (XmlNode Traslado in doctoRelacionado.ChildNodes)
+                                            foreach (XmlNode Traslado in doctoRelacionado.SelectNodes("*/*"))
                                             {
-                                                if ((doctoRelacionado.Name == prefijo + "Traslado"))
+                                                if ((Traslado.Name == prefijo + "Traslado"))
                                                 {
                                                     CLS_TrasladoSATInfo TrasladoInfo = new CLS_TrasladoSATInfo();
                                                     foreach (XmlAttribute attr in Traslado.Attributes)
@@ -1263,6 +1264,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                             break;
                                     }
                                 }
+                                ComercioExterior.Receptor = receptorInfo;
                                 foreach (XmlNode domicilio in receptor.ChildNodes)
                                 {
                                     if (domicilio.Name == "cce11:Domicilio")
@@ -1800,11 +1802,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 gComprobanteInfo.Folio = Comprobante.Folio;
                 gComprobanteInfo.FormaDePago = Comprobante.FormaPago;
                 gComprobanteInfo.IdgMaestra = 0;
-                // Only the first transfer is stored as Iva, whatever tax it is. For example, IEPS
-                // 80 followed by IVA 160 gives Iva = 80.
+                // Only IVA transfers are added to Iva. For example, IEPS 80 followed by IVA 160
+                // gives Iva = 160.
                 if (Comprobante.Impuestos.Traslados.Count > 0)
                 {
-                    gComprobanteInfo.Iva = Convert.ToDouble(Comprobante.Impuestos.Traslados[0].Importe);
+                    gComprobanteInfo.Iva = 0;
+                    foreach (cfdv3_3.ComprobanteImpuestosTraslado traslado in Comprobante.Impuestos.Traslados)
+                    {
+                        if (traslado.Impuesto.ToString() == "002")
+                        {
+                            gComprobanteInfo.Iva += Convert.ToDouble(traslado.Importe);
+                        }
+                    }
                 }
 
                 gComprobanteInfo.NoCertificadoSAT = ds.Tables["TimbreFiscalDigital"].Rows[0]["noCertificadoSAT"].ToString();
@@ -2175,8 +2184,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 gComprobanteInfo.IdgMaestra = 0;
                 if (Comprobante.Impuestos.Traslados.Count > 0)
                 {
-                    // As in the 3.3 version, Iva is the first transfer only.
-                    gComprobanteInfo.Iva = Convert.ToDouble(Comprobante.Impuestos.Traslados[0].importe);
+                    // As in the 3.3 version, Iva sums only IVA transfers.
+                    gComprobanteInfo.Iva = 0;
+                    foreach (cfdv3_2.ComprobanteImpuestosTraslado traslado in Comprobante.Impuestos.Traslados)
+                    {
+                        if (traslado.impuesto == cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA)
+                        {
+                            gComprobanteInfo.Iva += Convert.ToDouble(traslado.importe);
+                        }
+                    }
                 }
                 gComprobanteInfo.NoCertificadoSAT = ds.Tables["TimbreFiscalDigital"].Rows[0]["noCertificadoSAT"].ToString();
                 gComprobanteInfo.ReceptorCalle = Comprobante.Receptor.Domicilio.calle;
