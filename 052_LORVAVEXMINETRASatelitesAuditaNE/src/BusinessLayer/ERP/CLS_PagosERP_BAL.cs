@@ -1065,7 +1065,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
                         }
                         catch (Exception)
                         {
-
+                            // Procesado is NOT NULL in the destination, so an unreadable value becomes 0.
+                            drPagosERPNoEncontrado["Procesado"] = 0;
                         }
                         // These assignments write the same source values that were set above, so
                         // the final row content is unchanged by them.
