@@ -332,7 +332,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                     else
                         ContArchivos = 0;
 
-                    if (DTArchivosXML.Rows.Count > 0)
+                    if (ContArchivos > 0)
                     {
 
 
@@ -363,6 +363,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                         ContFilesProcessed++;
                         string MensajeError = string.Empty;
                         bool isReadOnlyDelete = true;
+                        oMaestra = null;
 
                         try
                         {
@@ -967,11 +968,11 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                             }
 
                             // Every file gets a bitácora row, whatever the outcome. IdgMaestraSAT
-                            // is filled only when the file raised no error, and then it points to
-                            // the last maestra row built.
+                            // is filled only when the file raised no error and built a maestra,
+                            // and then it points to the last maestra row built.
                             DataRow drBitacora = oDAL.BooksList.Find(x => x.BookName == "gBitacoraSAT").DataContent.NewRow();
                             drBitacora["NUM_DOC"] = oDAL.IdBitacora;
-                            if (string.IsNullOrEmpty(MensajeError))
+                            if (string.IsNullOrEmpty(MensajeError) && oMaestra != null)
                                 drBitacora["IdgMaestraSAT"] = oDAL.IdMaestra - 1;
                             drBitacora["CVE_BLOQ"] = oDAL.Cve_Bitacora;
                             drBitacora["FHA_ALTA"] = DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
