@@ -527,6 +527,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                     }
                                 }
                             }
+                            else
+                            {
+                                throw new Exception("El archivo XML no es válido.");
+                            }
                         }
                         catch (Exception ex)
                         {
@@ -786,8 +790,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
         }
 
         /// <summary>
-        /// On a query failure this returns an empty table. A caller reading Rows[0] then throws,
-        /// and the outer catch handles it.
+        /// On a query failure the original exception is passed on to the caller, and the outer
+        /// catch handles it.
         /// </summary>
         private DataTable CargarStatusProcesos()
         {
@@ -805,7 +809,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             }
             catch (Exception)
             {
-                return dt;
+                throw;
             }
         }
         #endregion
