@@ -85,8 +85,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             try
             {
                 // Sets ImportFinished for this session's process row. Errors inside the batch are
-                // rolled back by the SQL CATCH without raising to the caller. Only connection or
-                // command failures reach the catch below.
+                // rolled back by the SQL CATCH and raised again to the caller, as are connection
+                // or command failures, which reach the catch below.
                 SqlHelper.ExecuteNonQuery(string.Empty
                                         + string.Format("BEGIN TRY {0}", "\n")
                                         + string.Format("  BEGIN TRANSACTION {0}", "\n")
@@ -95,6 +95,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                         + string.Format("END TRY {0}", "\n")
                                         + string.Format("BEGIN CATCH {0}", "\n")
                                         + string.Format("  IF @@TRANCOUNT>0 ROLLBACK {0}", "\n")
+                                        + string.Format("  DECLARE @ErrMsg NVARCHAR(4000) SELECT @ErrMsg = ERROR_MESSAGE() RAISERROR('%s', 16, 1, @ErrMsg) {0}", "\n")
                                         + string.Format("END CATCH {0}", "\n"), this.ConnectionString);
             }
             catch (Exception ex)
@@ -174,7 +175,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                 // Picks which master date column is compared against the session's date range. Any
                 // other setting falls back to the stamping date.
-                if (ConfGeneralInfo.TipoFecha == "Fecha de Facturacion")
+                if (ConfGeneralInfo.TipoFecha == "Fecha de Facturación" || ConfGeneralInfo.TipoFecha == "Fecha de Facturacion")
                     FechaCompara = "FechaFacturacionSAT";
                 else
                     FechaCompara = "FechaTimbradoSAT";
@@ -215,6 +216,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 if (string.IsNullOrEmpty(ListaUUIDs))
                     return;
 
+                string tGMaestraSAT = this.gMaestraDAl.GetHeaderTableName("gMaestraSAT");
+
                 string FechaCompara = string.Empty;
                 if (ConfGeneralInfo.TipoFecha == "Fecha de Facturación")
                     FechaCompara = "FechaFacturacionSAT";
@@ -225,7 +228,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 SqlHelper.ExecuteNonQuery(string.Empty
                                         + string.Format("BEGIN TRY {0}", "\n")
                                         + string.Format("  BEGIN TRANSACTION {0}", "\n")
-                                        + string.Format("      UPDATE {0} SET CanceladoSAT=1,InformacionSAT='Cancelado', FechaCambioEstatusSAT = case when FechaCambioEstatusSAT is null then '{4}' else FechaCambioEstatusSAT end WHERE UUIDSAT IN ({5}) {3}", "gMaestraSat", FechaCompara, SesionId, "\n", System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss"), ListaUUIDs)
+                                        + string.Format("      UPDATE {0} SET CanceladoSAT=1,InformacionSAT='Cancelado', FechaCambioEstatusSAT = case when FechaCambioEstatusSAT is null then '{4}' else FechaCambioEstatusSAT end WHERE UUIDSAT IN ({5}) {3}", tGMaestraSAT, FechaCompara, SesionId, "\n", System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss"), ListaUUIDs)
                                         + string.Format("  COMMIT TRANSACTION {0}", "\n")
                                         + string.Format("END TRY {0}", "\n")
                                         + string.Format("BEGIN CATCH {0}", "\n")
@@ -275,6 +278,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                     FechaCompara = "FechaTimbradoSAT";
 
                 string ConditionQuery = string.Empty;
+                string tGMaestraSAT = this.gMaestraDAl.GetHeaderTableName("gMaestraSAT");
 
                 // Every entry's UPDATE goes into one batch inside one transaction, so an SQL error
                 // rolls back all of them.
@@ -283,16 +287,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                 foreach (string[] UUID in UUIDs)
                 {
-                    // The cancellation date is only written when [1] has text. Convert.ToDateTime
-                    // parses with the current culture. An unparsable date or an entry shorter than
-                    // two items throws before anything is sent. The outer catch then swallows it,
-                    // so no row in the list is updated.
-                    string ComplementoCancelacion = string.IsNullOrEmpty(UUID[1]) ? "" : string.Format(", FechaCancelacionSAT = '{0}'", Convert.ToDateTime(UUID[1].ToString().Trim()).ToString("yyyy-MM-dd H:mm:ss"));
+                    // The cancellation date is only written when [1] exists and parses.
+                    // DateTime.TryParse uses the current culture. An entry without a usable date
+                    // is still marked cancelled, without the date.
+                    DateTime FechaCancelacion;
+                    string ComplementoCancelacion = (UUID.Length < 2 || string.IsNullOrEmpty(UUID[1]) || !DateTime.TryParse(UUID[1].Trim(), out FechaCancelacion)) ? "" : string.Format(", FechaCancelacionSAT = '{0}'", FechaCancelacion.ToString("yyyy-MM-dd H:mm:ss"));
 
                     // Each UPDATE matches one UUID exactly. The change time stays
                     // first-write-only, as in the other overloads. The time stamp uses the client
                     // clock, not the server clock.
-                    ConditionQuery += string.Format("      UPDATE {0} SET CanceladoSAT=1,InformacionSAT='Cancelado', FechaCambioEstatusSAT = case when FechaCambioEstatusSAT is null then '{4}' else FechaCambioEstatusSAT end {6}  WHERE UUIDSAT='{5}' {3}", "gMaestraSat", FechaCompara, SesionId, "\n", System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss"), Funciones.sqlEscape(UUID[0]), ComplementoCancelacion);
+                    ConditionQuery += string.Format("      UPDATE {0} SET CanceladoSAT=1,InformacionSAT='Cancelado', FechaCambioEstatusSAT = case when FechaCambioEstatusSAT is null then '{4}' else FechaCambioEstatusSAT end {6}  WHERE UUIDSAT='{5}' {3}", tGMaestraSAT, FechaCompara, SesionId, "\n", System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss"), Funciones.sqlEscape(UUID[0]), ComplementoCancelacion);
 
                 }
 
