@@ -56,10 +56,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
             string FullFileName = XMLFile_;
 
-            // The first dialog's result is overwritten by the second call, so only the options
-            // entered in the second dialog are used.
             string TestOptions = ShowFormTest("Overwite");
-            TestOptions = ShowFormTest("");
 
             if (string.IsNullOrEmpty(TestOptions)) return;
 
@@ -155,8 +152,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         oIoXML.AgrupacionesList = GLOBAL_Agrupaciones;
                         oIoXML.CompanyList = CompaniasList;
 
-                        // An invalid file saves nothing and sets no error. The finally block then
-                        // neither moves nor deletes it, and the log records "OK".
+                        // IsValid throws on an invalid file, so the catch records the error and the
+                        // finally block moves the file aside.
                         if (oIoXML.IsValid(PatXMLFile))
                         {
                             ogMaestraInfo = new CLS_gMaestraInfo();
@@ -218,14 +215,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             #region *** Old Version ***
                             else
                             {
-                                // A load failure is swallowed here. MyComprobanteV3_2 then stays
-                                // the empty object created above, and GetXMLInfo receives it.
+                                // A load failure is passed on to the outer catch, which records
+                                // it as the file's error.
                                 try
                                 {
                                     MyComprobanteV3_2 = cfdv3_2.Comprobante.LoadFromFile(PatXMLFile);
                                 }
                                 catch
                                 {
+                                    throw;
                                 }
 
                                 ogMaestraInfo = oIoXML.GetXMLInfo(ogMaestraInfo, MyComprobanteV3_2, oBitacoraInfo);
@@ -605,8 +603,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 }
 
                 // Each catalog is written only when its auto-import flag is on and it has header
-                // rows. Any failure is swallowed, so one failing catalog stops the later ones
-                // silently.
+                // rows. Any failure goes to the outer catch, which shows and records it; later
+                // catalogs are not written.
                 try
                 {
                     if (AutoImmportClient && ClientsDataset != null && ClientsDataset.HeaderTable.Rows.Count > 0)
@@ -629,6 +627,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 }
                 catch
                 {
+                    throw;
                 }
             }
             catch (Exception ex)
