@@ -298,6 +298,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         ContFilesProcessed++;
                         string Message = string.Empty;
                         bool moveFileAfter = true;
+                        gmaestraInfo = null;
                         try
                         {
                             UUIDFile = fileItem.Substring(fileItem.LastIndexOf("\\") + 1, fileItem.LastIndexOf(".") - fileItem.LastIndexOf("\\") - 1);
