@@ -179,6 +179,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         string ErrorMssgTemp = string.Empty;
                         bool MoveOnError = true;
                         int eSatRow = 0;
+                        gMaestraInfo = null;
                         try
                         {
                             // Takes the file name between the last backslash and the last dot,
@@ -231,7 +232,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                     UUIDActivo = gMaestraInfo.uuid;
                                     if (IsMisatix)
                                     {
-                                        AddendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, AddendaNumOrdenInfo);
+                                        AddendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                     }
                                     ValesDeDespensaInfo = GetComplementoValesDeDespensa(gMaestraInfo);
                                     if (ConfGeneralInfo.EstadoDeCuentaCombustible)
@@ -256,7 +257,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                     UUIDActivo = gMaestraInfo.uuid;
                                     if (IsMisatix)
                                     {
-                                        AddendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, AddendaNumOrdenInfo);
+                                        AddendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                     }
                                     ValesDeDespensaInfo = GetComplementoValesDeDespensa(gMaestraInfo);
                                     if (ConfGeneralInfo.EstadoDeCuentaCombustible)
@@ -554,9 +555,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                                 if (!string.IsNullOrEmpty(ErrorMssgTemp))
                                 {
-                                    // The message passed here is ErrorMssg, not ErrorMssgTemp; the
+                                    // The message passed here is ErrorMssgTemp; the
                                     // third argument marks duplicates as a success.
-                                    SetResultToImported(UUIDActivo, ErrorMssg, ErrorMssgTemp == "El comprobante ya existe");
+                                    SetResultToImported(UUIDActivo, ErrorMssgTemp, ErrorMssgTemp == "El comprobante ya existe");
                                 }
                             }
                             else
