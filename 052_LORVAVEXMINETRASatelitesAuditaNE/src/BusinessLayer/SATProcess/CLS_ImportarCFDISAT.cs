@@ -100,15 +100,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             // ExpiredTime is set only by ReadyTimer_Tick.
             ReadyTimer.Interval = 10000;
             ReadyTimer.Start();
+            DateTime deadline = DateTime.Now.AddMilliseconds(ReadyTimer.Interval);
             bool goOn = true;
             // Any exception from opening the file is swallowed and the loop retries at once, so a
-            // file that stays locked keeps this loop spinning until the timer expiry sets
-            // ExpiredTime.
+            // file that stays locked keeps this loop spinning until the ten seconds have passed.
             while (goOn)
             {
                 try
                 {
-                    if (ExpiredTime)
+                    if (ExpiredTime || DateTime.Now >= deadline)
                         return "Por error del SAT, el archivo no se descargó.";
                     if (!File.Exists(FileName))
                         return "Por error del SAT, el archivo no se descargó.";
