@@ -1750,7 +1750,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             }
                             catch
                             {
-                                nRow[ColumnNames.SATProcessCANC.Total] = TDItems[16].InnerText;
+                                nRow[ColumnNames.SATProcessCANC.Total] = DBNull.Value;
                             }
 
                             SATProcessCANC.Rows.Add(nRow);
@@ -1829,7 +1829,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         }
                         catch
                         {
-                            nRow[ColumnNames.CANCEnProceso.Total] = TDItems[16].InnerText;
+                            nRow[ColumnNames.CANCEnProceso.Total] = DBNull.Value;
                         }
 
                         CANCEnProceso.Rows.Add(nRow);
@@ -1884,7 +1884,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             }
                             catch
                             {
-                                newRow[ColumnNames.Metadata.Total] = TDItems[16].InnerText;
+                                newRow[ColumnNames.Metadata.Total] = DBNull.Value;
                             }
 
                             dtMetadata.Rows.Add(newRow);
@@ -2356,7 +2356,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         if (i == ts.Days && IniMonth < fin)
                         {
                             dtMonths.Rows.Add(new object[] {
-                                ts.Days == 0? IniMonth : IniMonth.AddSeconds(1),
+                                IniMonth == ini ? IniMonth : IniMonth.AddSeconds(1),
                                 fin
                             });
                         }
