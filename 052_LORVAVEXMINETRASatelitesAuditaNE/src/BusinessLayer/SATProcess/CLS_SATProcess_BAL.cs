@@ -180,14 +180,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             // success.
                             if (gMaestraSAT_BAL.CancelOnSatellite(gMaestra, fields))
                             {
-                                LoadingSplash.SetWaitFormDescription($"Cancelando UUID {r["UUIDSAT"].ToString()}");
+                                LoadingSplash.SetWaitFormDescription(cancelado ? $"Validando UUID {r["UUIDSAT"].ToString()}" : $"Cancelando UUID {r["UUIDSAT"].ToString()}");
 
                             }
                         }
                     }
                 }
-                // Skipped when an exception is thrown, so the wait form can stay open after a
-                // failure.
+                // Closed here on success; the catch closes it after a failure.
                 if (LoadingSplash.IsSplashFormVisible)
                 {
                     LoadingSplash.CloseWaitForm();
@@ -195,6 +194,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             }
             catch (Exception message)
             {
+                if (LoadingSplash != null && LoadingSplash.IsSplashFormVisible)
+                {
+                    LoadingSplash.CloseWaitForm();
+                }
 
                 // Rewrapping keeps only the inner message with the method name; the stack trace
                 // and exception type are lost.
