@@ -666,7 +666,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         QueryInsertConcept += " VALUES (";
                         // The header's NUM_DOC is used for both CVE_ENC and NUM_DOC of each line.
                         // getdate() stays as SQL text so the server fills in both dates.
-                        QueryInsertConcept += string.Format("{0},{1},{2},{3},{4},{5},'{6}',{7},", Concept_CVE_BLOQ, Num_DocDBENC, Num_DocDBENC, "getdate()", "getdate()", "null", EscapeSql(gUsuario.Iniciales), 1);
+                        QueryInsertConcept += string.Format("{0},{1},{2},{3},{4},{5},'{6}',", Concept_CVE_BLOQ, Num_DocDBENC, Num_DocDBENC, "getdate()", "getdate()", "null", EscapeSql(gUsuario.Iniciales));
+                        var ContDet = 0;
 
                         var Descripcion = "";
                         var noIdentificacion = "";
@@ -702,6 +703,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                 valorUnitario = concepto.ValorUnitario;
                                 Importe = concepto.Importe;
                                 DescuentoConcepto = concepto.Descuento;
+                                TrasladoImpuesto = TrasladoTipoFactor = RetencionImpuesto = RetencionTipoFactor = "";
+                                TrasladoBase = TrasladoTasaoCuota = TrasladoImporte = RetencionBase = RetencionTasaoCuota = RetencionImporte = 0;
                                 if ((concepto.Impuestos != null) && (concepto.Impuestos.Traslados != null && concepto.Impuestos.Traslados.Count > 0))
                                 {
                                     // The first transfer and the first withholding of each concept
@@ -727,7 +730,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                                 // Text values have their apostrophes doubled before being placed
                                 // inside quotes. Decimals are written through string.Format.
-                                SqlHelper.ExecuteNonQuery(QueryInsertConcept
+                                SqlHelper.ExecuteNonQuery(QueryInsertConcept + string.Format("{0},", ++ContDet)
                                     + string.Format("'{0}','{1}','{2}','{3}','{4}','{5}',", EscapeSql(Descripcion), EscapeSql(noIdentificacion), EscapeSql(unidad), EscapeSql(ClaveProducto), EscapeSql(ClaveProdServ), EscapeSql(ClaveUnidad))
                                     + string.Format("{0},{1},{2},{3},", Cantidad, valorUnitario, Importe, DescuentoConcepto)
                                     + string.Format("'{0}','{1}','{2}','{3}',", EscapeSql(TrasladoImpuesto), EscapeSql(TrasladoTipoFactor), EscapeSql(RetencionImpuesto), EscapeSql(RetencionTipoFactor))
@@ -744,7 +747,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                 Cantidad = concepto.cantidad;
                                 valorUnitario = concepto.valorUnitario;
                                 Importe = concepto.importe;
-                                SqlHelper.ExecuteNonQuery(QueryInsertConcept
+                                SqlHelper.ExecuteNonQuery(QueryInsertConcept + string.Format("{0},", ++ContDet)
                                     + string.Format("'{0}','{1}','{2}','{3}','{4}','{5}',", EscapeSql(Descripcion), EscapeSql(noIdentificacion), EscapeSql(unidad), EscapeSql(ClaveProducto), EscapeSql(ClaveProdServ), EscapeSql(ClaveUnidad))
                                     + string.Format("{0},{1},{2},{3},", Cantidad, valorUnitario, Importe, DescuentoConcepto)
                                     + string.Format("'{0}','{1}','{2}','{3}',", EscapeSql(TrasladoImpuesto), EscapeSql(TrasladoTipoFactor), EscapeSql(RetencionImpuesto), EscapeSql(RetencionTipoFactor))
