@@ -520,23 +520,28 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         {
             try
             {
-                // The extraction folder is the zip's folder. Any .txt already in it is read again
-                // together with the new files.
+                // The extraction folder is the zip's folder. Only the .txt files contained in this
+                // zip are read.
                 string folderExtraction = pathZip.Replace(filename, "");
                 if (!Directory.Exists(folderExtraction))
                     Directory.CreateDirectory(folderExtraction);
 
                 Log("Extrayendo archivo...");
+                List<string> lExtractedFiles = new List<string>();
                 using (ZipFile z = ZipFile.Read(pathZip))
                 {
                     z.ExtractAll(folderExtraction, ExtractExistingFileAction.OverwriteSilently);
+                    foreach (ZipEntry lEntry in z)
+                        if (!lEntry.IsDirectory && lEntry.FileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
+                            lExtractedFiles.Add(Path.Combine(folderExtraction, lEntry.FileName));
                     // The using block also disposes the zip, so this second Dispose has no further
                     // effect.
                     z.Dispose();
                 }
 
                 Log("Leyendo contenido de los archivos...");
-                foreach (var file in Directory.GetFiles(folderExtraction, "*.txt"))
+                TablaTemporal.Clear();
+                foreach (var file in lExtractedFiles)
                     FileToTable(file);
 
                 // Daily counts are saved only when at least one row was read. When nothing was
@@ -606,8 +611,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         {
             try
             {
-                // The columns are created on first use only. TablaTemporal is never cleared, so
-                // rows keep adding up across files and calls on the same instance.
+                // The columns are created on first use only. TablaTemporal is not cleared here, so
+                // rows add up across the files read.
                 if (TablaTemporal.Columns.Count < 1)
                 {
                     CargarEstructuraTabla();
