@@ -295,7 +295,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
 
         /// <summary>
         /// Returns the Id assigned by the central server. Any failure, including a Comments error,
-        /// is swallowed and returns -1, which the caller treats as a failed save.
+        /// is logged and returns -1, which the caller treats as a failed save.
         /// </summary>
         private int SaveRequestOnServer(CLS_SolicitudInfo SATWSSolicitudInfo) {
             try {
@@ -321,7 +321,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess {
                     return Convert.ToInt32(valueAttrib);
                 }
                 throw new Exception(str);
-            } catch (Exception) {
+            } catch (Exception exception) {
+                this.Log("SaveRequestOnServer: " + exception.Message, false);
             }
             return -1;
         }
