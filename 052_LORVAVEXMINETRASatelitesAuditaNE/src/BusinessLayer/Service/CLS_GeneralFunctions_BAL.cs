@@ -37,10 +37,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                                 , LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.EventRegisterName);
                 }
 
-                EventLog evLog = new EventLog(LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.EventRegisterName);
-                evLog.Source = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.EventSource;
-                evLog.Log = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.EventRegisterName;
-                evLog.WriteEntry(msg, EntryType, EventId);                
+                using (EventLog evLog = new EventLog(LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.EventRegisterName))
+                {
+                    evLog.Source = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.EventSource;
+                    evLog.Log = LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Properties.Resources.EventRegisterName;
+                    evLog.WriteEntry(msg, EntryType, EventId);
+                }
                 return true;
             }
             catch (Exception ex)
@@ -69,19 +71,21 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 string projectName = (LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectName ?? string.Empty).Replace("\"", string.Empty);
 
-                Process process = new Process();
-                process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-                process.StartInfo.FileName = "sc.exe";
-                // sc.exe needs a space after "binpath=", "start=" and "displayname=", and the path
-                // and display name are quoted so spaces in them survive; quotes were stripped from
-                // the project name so it cannot close the display name early.
-                process.StartInfo.Arguments = "create " + serviceName + " binpath=\"" + servicePath + "\" start=auto displayname=\"AuditaNetService (" + projectName + ")\"";
-                // The "runas" verb asks Windows to elevate, since creating or changing a service
-                // needs administrator rights; the exit code of sc.exe is not read, so success is
-                // judged only by the check afterwards.
-                process.StartInfo.Verb = "runas";
-                process.Start();
-                process.WaitForExit();
+                using (Process process = new Process())
+                {
+                    process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
+                    process.StartInfo.FileName = "sc.exe";
+                    // sc.exe needs a space after "binpath=", "start=" and "displayname=", and the path
+                    // and display name are quoted so spaces in them survive; quotes were stripped from
+                    // the project name so it cannot close the display name early.
+                    process.StartInfo.Arguments = "create " + serviceName + " binpath= \"" + servicePath + "\" start= auto displayname= \"AuditaNetService (" + projectName + ")\"";
+                    // The "runas" verb asks Windows to elevate, since creating or changing a service
+                    // needs administrator rights; the exit code of sc.exe is not read, so success is
+                    // judged only by the check afterwards.
+                    process.StartInfo.Verb = "runas";
+                    process.Start();
+                    process.WaitForExit();
+                }
 
                 // Checking again after sc.exe ends is the only proof the service was created,
                 // because a denied elevation or a failed sc call leaves no other sign here.
@@ -103,7 +107,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 if (!IsServiceInstalled()) { throw new Exception("El servicio de AuditaNet no está instalado en su sistema."); }
 
                 string serviceName = string.Format("{0}${1}", ServiceName, LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode);
-                Process process = new Process
+                using (Process process = new Process
                 {
                     StartInfo =
                 {
@@ -112,9 +116,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     Arguments = "delete " + serviceName,
                     Verb = "runas"
                 }
-                };
-                process.Start();
-                process.WaitForExit();
+                })
+                {
+                    process.Start();
+                    process.WaitForExit();
+                }
 
                 // sc delete can leave the service marked for deletion while it is still running or
                 // open elsewhere, so it may still show as installed here.
@@ -136,7 +142,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 if (!IsServiceInstalled()) { throw new Exception("El servicio de AuditaNet no está instalado en su sistema."); }
 
                 string serviceName = string.Format("{0}${1}", ServiceName, LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode);
-                Process process = new Process
+                using (Process process = new Process
                 {
                     StartInfo =
                 {
@@ -145,12 +151,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     Arguments = "start " + serviceName,
                     Verb = "runas"
                 }
-                };
-                // Start and stop return once sc.exe ends, which can be before the service reaches
-                // its new state; callers that need the state should poll IsServiceRunning or
-                // IsServiceStopped.
-                process.Start();
-                process.WaitForExit();
+                })
+                {
+                    // Start and stop return once sc.exe ends, which can be before the service reaches
+                    // its new state; callers that need the state should poll IsServiceRunning or
+                    // IsServiceStopped.
+                    process.Start();
+                    process.WaitForExit();
+                }
             }
             catch (Exception ex)
             {
@@ -165,7 +173,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 if (!IsServiceInstalled()) { throw new Exception("El servicio de AuditaNet no está instalado en su sistema."); }
                
                 string serviceName = string.Format("{0}${1}", ServiceName, LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode);
-                Process process = new Process
+                using (Process process = new Process
                 {
                     StartInfo =
                 {
@@ -174,9 +182,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     Arguments = "stop " + serviceName,
                     Verb = "runas"
                 }
-                };
-                process.Start();
-                process.WaitForExit();
+                })
+                {
+                    process.Start();
+                    process.WaitForExit();
+                }
             }
             catch (Exception ex)
             {
