@@ -18,6 +18,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         System.Timers.Timer VerifyTimer = new System.Timers.Timer();
         System.Timers.Timer ContinuosTimer = new System.Timers.Timer();
         System.Timers.Timer WaitTimer = new System.Timers.Timer();
+        private readonly object QueueLock = new object();
 
         string MonitorConfigPath = Properties.Resources.MonitorConfigFileName;
         MonitorSAT SATWSMonitor;
@@ -136,6 +137,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
         private void ContinuosTimer_Tick(object sender, EventArgs e)
         {
+            lock (QueueLock)
+            {
             try
             {
                 // The tick stops its own timer first so a slow pass is never re-entered by the
@@ -340,6 +343,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             {
                 Log($"ContinuosTimer_Tick: {ex.Message}");
             }
+            }
         }
 
         private void LoadConfig()
@@ -420,6 +424,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
         private void ExecuteVerifyRequests()
         {
+            lock (QueueLock)
+            {
             // All timers stop while verifying so the queue pass does not run between the reload
             // and the verification; the continuous timer restarts right after.
             WaitTimer.Stop();
@@ -439,6 +445,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             else
             {
                 Processing = false;
+            }
             }
         }
 
@@ -463,9 +470,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     CLS_SolicitudInfo iSolicitud = Solicitudes[i];
                     VerifySelectProject(iSolicitud.ProjectId);
                     CLS_VerificacionInfo oVerificacionInfo;
-                    // A request already Terminada is not verified again; if it is not in the
-                    // download queue, it is set back to Aceptada so a later pass verifies it and
-                    // queues it again.
+                    // A request already Terminada is not verified again; if it is neither waiting
+                    // for nor running a download, it is set back to Aceptada so a later pass
+                    // verifies it and queues it again.
                     if (iSolicitud.EstatusAuditaNET == SolicitudSAT.Status.Terminada)
                     {
                         MonitorSAT monitorSAT = MonitorSAT.LoadFromFile(MonitorConfigPath);
@@ -473,7 +480,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         {
                             monitorSAT.EnEsperaDescarga = new List<MonitorSATEnEsperaDeDescarga>();
                         }
-                        if (!monitorSAT.EnEsperaDescarga.Exists(x => x.IdSolicitudSAT == iSolicitud.IdSolicitud))
+                        if (!monitorSAT.EnEsperaDescarga.Exists(x => x.IdSolicitudSAT == iSolicitud.IdSolicitud)
+                            && !(monitorSAT.Descargando?.Exists(x => x.IdSolicitudSAT == iSolicitud.IdSolicitud) ?? false))
                         {
                             iSolicitud.EstatusAuditaNET = SolicitudSAT.Status.Aceptada;
                             iSolicitud.DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), iSolicitud.EstatusAuditaNET);
@@ -610,7 +618,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         private void LaunchDownload(CLS_SolicitudInfo _solicitudInfo)
         {
             Log($"Descarga ejecutada: {{Proyecto: {_solicitudInfo.ProjectId}, NumDocSolicitud: {_solicitudInfo.Id}}}");
-            System.Diagnostics.Process proc = new System.Diagnostics.Process();
+            using (System.Diagnostics.Process proc = new System.Diagnostics.Process())
+            {
             proc.StartInfo.FileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AuditaNET.exe");
             // The user's login and password are passed on the command line, followed by the run
             // code, the request number and the project id.
@@ -619,18 +628,21 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             proc.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
             proc.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
             proc.Start();
+            }
         }
 
         public void LaunchImport(CLS_SolicitudInfo _solicitudInfo)
         {
             Log($"Importación ejecutada: {{Proyecto: {_solicitudInfo.ProjectId}, NumDocSolicitud: {_solicitudInfo.Id}}}");
-            System.Diagnostics.Process proc = new System.Diagnostics.Process();
+            using (System.Diagnostics.Process proc = new System.Diagnostics.Process())
+            {
             proc.StartInfo.FileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AuditaNET.exe");
             string Args = $"{PROCNASA.GLOBAL.gUsuario.Login} {PROCNASA.GLOBAL.gUsuario.Password} {"ANDB"} {_solicitudInfo.Id} [ProjectId={_solicitudInfo.ProjectId}] [EXEC]";
             proc.StartInfo.Arguments = Args;
             proc.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
             proc.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
             proc.Start();
+            }
         }
 		#endregion Ejecutables
 
