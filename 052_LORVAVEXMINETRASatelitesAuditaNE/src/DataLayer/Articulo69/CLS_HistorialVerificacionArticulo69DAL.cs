@@ -237,9 +237,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 CLS_MAESTRA Maestra = new CLS_MAESTRA() { ConnectionString = this.ConnectionString };
                 HeaderTableName = Maestra.GetHeaderTableName(BookName);
                 if (!string.IsNullOrEmpty(HeaderTableName))
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};", HeaderTableName, id), ConnectionString));
+                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1}; SELECT @@ROWCOUNT;", HeaderTableName, id), ConnectionString));
                 // Returns int.MinValue when no table is mapped for the book. Otherwise the result
-                // is Convert.ToInt32 of ExecuteScalar on an UPDATE.
+                // is the number of rows changed by the UPDATE.
                 return int.MinValue;
             }
             catch (Exception ex)
