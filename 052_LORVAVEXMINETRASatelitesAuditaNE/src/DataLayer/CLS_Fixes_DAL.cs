@@ -224,7 +224,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             // The cast to int assumes COUNT(*) returns an int. SQL Server returns
                             // int for COUNT unless COUNT_BIG is used.
                             int iRecords = (int)SqlHelper.ExecuteScalar(oQuery.ToString(), CONFIG.EstuderConnectionString);
-                            if (iRecords == 0)
+                            if (iRecords == 0 && IdMenuToDelete != IdMenuOk)
                             {
                                 oQuery.Clear();
                                 oQuery.Append($"DELETE FROM DBNIVMEN00 WHERE ID = {IdMenuToDelete};");
@@ -305,15 +305,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         {
                             oQuery.Clear();
                             string sDescription = oRow3["Description"].ToString();
-                            // This lookup does not filter on ItemType or ID > 0, so rows of
-                            // another type with the same description can land at index 0 or 1.
+                            // This lookup keeps only type-2 rows but does not filter on ID > 0.
                             // Only the first two rows are merged. A third duplicate remains until
                             // the next run.
                             oQuery.Append($@"
                             SELECT Id 
                             FROM dbRibbonConfiguration 
                             WHERE [Description] = '{EscapeSql(sDescription)}' 
-                            AND ProgramCode = '{EscapeSql(ProgramCode)}'");
+                            AND ProgramCode = '{EscapeSql(ProgramCode)}'
+                            AND ItemType = 2");
                             DataTable ContainerRows = SqlHelper.ExecuteDatatable(oQuery.ToString(), CONFIG.EstuderConnectionString);
 
                             int ik = (int)ContainerRows.Rows[0]["Id"];
@@ -321,7 +321,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
                             oQuery.Clear();
                             // Row ik takes row il's values before il is deleted. Children that
-                            // point to il through ParentId are not repointed here.
+                            // point to il through ParentId are repointed to ik before il is deleted.
                             oQuery.Append($@"
                             UPDATE dbRibbonConfiguration
                             SET 
@@ -332,6 +332,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             WHERE ID = {ik};");
 
                             SqlHelper.ExecuteNonQuery(oQuery.ToString(), CONFIG.EstuderConnectionString);
+
+                            SqlHelper.ExecuteDatatable("UPDATE dbRibbonConfiguration SET ParentId = @ik WHERE ParentId = @il",
+                                new System.Collections.Hashtable { { "@ik", ik }, { "@il", il } }, CONFIG.EstuderConnectionString, 0);
 
                             oQuery.Clear();
                             oQuery.Append($"DELETE FROM dbRibbonConfiguration WHERE ID = {il};");
