@@ -386,9 +386,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             try
             {
                 // The query is built against BookName directly and only touches live rows whose
-                // VisualizarResumen is NULL, setting them to 1. Any failure is swallowed and
-                // reported as 0.
-                return Int32.Parse(SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET {1} = 1 WHERE NUM_DOC >0 AND {1} IS NULL; SELECT @@RowCount ", BookName, "VisualizarResumen", Enabled), ConnectionString).ToString());
+                // VisualizarResumen is NULL, setting them to 1 when Enabled is true and 0
+                // otherwise. Any failure is swallowed and reported as 0.
+                return Int32.Parse(SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET {1} = {2} WHERE NUM_DOC >0 AND {1} IS NULL; SELECT @@RowCount ", BookName, "VisualizarResumen", (Enabled ? 1 : 0)), ConnectionString).ToString());
             }
             catch
             {
