@@ -130,7 +130,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         {
                                             if (concepto.Impuestos.Traslados != null || concepto.Impuestos.Retenciones != null)
                                             {
-                                                if (concepto.Impuestos.Traslados.Count > 0 || concepto.Impuestos.Retenciones.Count > 0)
+                                                if ((concepto.Impuestos.Traslados != null && concepto.Impuestos.Traslados.Count > 0) || (concepto.Impuestos.Retenciones != null && concepto.Impuestos.Retenciones.Count > 0))
                                                 {
                                                     //Obtengo el Iddet de gComprobanteSATDet
                                                     object Det = SqlHelper.ExecuteScalar(string.Format("select Det.iddet from {5} Det " +
@@ -289,6 +289,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             }
                         }
                     }
+                    if (ImpuestosTable.Rows.Count > 0)
+                    {
+                        dal.GetFolio(BookName, ActualSerieFolio);
+                        InsertBulk(ImpuestosTable, headerTable);
+                    }
                 }
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
@@ -433,7 +438,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         {
                                             if (concepto.Impuestos.Traslados != null || concepto.Impuestos.Retenciones != null)
                                             {
-                                                if (concepto.Impuestos.Traslados.Count > 0 || concepto.Impuestos.Retenciones.Count > 0)
+                                                if ((concepto.Impuestos.Traslados != null && concepto.Impuestos.Traslados.Count > 0) || (concepto.Impuestos.Retenciones != null && concepto.Impuestos.Retenciones.Count > 0))
                                                 {
                                                     // Concepts are paired with the stored detail rows by
                                                     // position p, which only advances on taxed concepts.
@@ -441,7 +446,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     // concept is not processed.
                                                     if (String.Compare(concepto.NoIdentificacion, doc.dtDet.Rows[p]["noIdentificacion"].ToString().Trim(), true) != 0)
                                                     {
-                                                        i++;
+                                                        p++;
                                                         continue;
                                                     }
 
@@ -544,8 +549,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 }
 
                                 // The flush happens after buffer records, or on the last row. The
-                                // "Actualizado" update is only appended on rows that do not
-                                // trigger a flush.
+                                // "Actualizado" update is appended on every row before the check,
+                                // so it runs in the same batch as the row's taxes.
+                                SbScript.AppendLine(string.Format("update {0} set [Actualizado] = 1 where num_doc = {1};", "gMaestraSAT", NUM_DOC));
                                 if (maxBuffer == MaxBuffer - 1 || i == dt.Rows.Count - 1)
                                 {
                                     CallBack.FireEvent(new CLS_BackgroundResponseInfo() {
@@ -558,9 +564,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 }
                                 else {
                                     maxBuffer = maxBuffer + 1;
-                                    // This statement joins the next batch's script and runs in
-                                    // that batch's transaction.
-                                    SbScript.AppendLine(string.Format("update {0} set [Actualizado] = 1 where num_doc = {1};", "gMaestraSAT", NUM_DOC));
                                 }
 
                                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
@@ -579,6 +582,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             }
                         }
                     }
+                    if (SbScript.Length > 0)
+                        EjecutaInserciones(SbScript);
                 }
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
@@ -693,7 +698,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         }
                                         else
                                         {
-                                            if (concepto.Impuestos.Traslados.Count <= 0 && concepto.Impuestos.Retenciones.Count <= 0)
+                                            if ((concepto.Impuestos.Traslados == null || concepto.Impuestos.Traslados.Count <= 0) && (concepto.Impuestos.Retenciones == null || concepto.Impuestos.Retenciones.Count <= 0))
                                             {
                                                 r++;
                                                 continue;
@@ -851,6 +856,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 SbDeleteRetenciones.AppendLine(String.Format(" delete Aud_ImpuestosRetenciones where IdComprobante = {0} ", Convert.ToInt32(NUM_DOC)));
                                 SbRetE.AppendLine(SbDeleteRetenciones.ToString());
 
+                                if (Cfdi.Impuestos != null && Cfdi.Impuestos.Traslados != null)
                                 foreach (CfdLib.ComprobanteImpuestosTraslado traslado in Cfdi.Impuestos.Traslados)
                                 {
                                     StringBuilder SbT = new StringBuilder();
@@ -880,6 +886,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                     SbD.AppendLine(SbT.ToString());
                                 }
 
+                                if (Cfdi.Impuestos != null && Cfdi.Impuestos.Retenciones != null)
                                 foreach (CfdLib.ComprobanteImpuestosRetencion retencion in Cfdi.Impuestos.Retenciones)
                                 {
                                     StringBuilder SbT = new StringBuilder();
@@ -1066,6 +1073,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             // together.
             SbScript.AppendLine("begin catch");
             SbScript.AppendLine("rollback tran;");
+            SbScript.AppendLine("throw;");
             SbScript.AppendLine("end catch");
 
             if (!string.IsNullOrEmpty(SbScript.ToString()))
@@ -1301,7 +1309,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                     {
                                         if (concepto.Impuestos.Traslados != null || concepto.Impuestos.Retenciones != null)
                                         {
-                                            if (concepto.Impuestos.Traslados.Count > 0 || concepto.Impuestos.Retenciones.Count > 0)
+                                            if ((concepto.Impuestos.Traslados != null && concepto.Impuestos.Traslados.Count > 0) || (concepto.Impuestos.Retenciones != null && concepto.Impuestos.Retenciones.Count > 0))
                                             {
                                                 //Obtengo el Iddet de gComprobanteSATDet
                                                 object Det = SqlHelper.ExecuteScalar(string.Format("select Det.iddet from {5} Det " +
@@ -1349,7 +1357,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                         // A concept that has both transfers and withholdings
                                                         // keeps only its transfers. The row's message notes
                                                         // that the withholdings were left out.
-                                                        if (0 < concepto.Impuestos.Traslados.Count)
+                                                        if (concepto.Impuestos.Traslados != null && 0 < concepto.Impuestos.Traslados.Count)
                                                         {
                                                             if (!msj.Contains("Impuestos Retenidos Importados"))
                                                             {
@@ -1449,6 +1457,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 IntValue = i
                             });
                         }
+                    }
+                    if (ImpuestosTable.Rows.Count > 0)
+                    {
+                        dal.GetFolio(BookName, ActualSerieFolio);
+                        InsertBulk(ImpuestosTable, headerTable);
                     }
                 }
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
@@ -1637,7 +1650,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                         }
                                         else
                                         {
-                                            if (concepto.Impuestos.Traslados.Count <= 0 && concepto.Impuestos.Retenciones.Count <= 0)
+                                            if ((concepto.Impuestos.Traslados == null || concepto.Impuestos.Traslados.Count <= 0) && (concepto.Impuestos.Retenciones == null || concepto.Impuestos.Retenciones.Count <= 0))
                                             {
                                                 r++;
                                                 continue;
@@ -1786,6 +1799,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                 SbDeleteRetenciones.AppendLine(String.Format(" delete Aud_ImpuestosRetenciones where IdComprobante = {0} ", Convert.ToInt32(NUM_DOC)));
                                 SbRetE.AppendLine(SbDeleteRetenciones.ToString());
 
+                                if (Cfdi.Impuestos != null && Cfdi.Impuestos.Traslados != null)
                                 foreach (CfdLib.ComprobanteImpuestosTraslado traslado in Cfdi.Impuestos.Traslados)
                                 {
                                     StringBuilder SbT = new StringBuilder();
@@ -1811,6 +1825,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                     SbD.AppendLine(SbT.ToString());
                                 }
 
+                                if (Cfdi.Impuestos != null && Cfdi.Impuestos.Retenciones != null)
                                 foreach (CfdLib.ComprobanteImpuestosRetencion retencion in Cfdi.Impuestos.Retenciones)
                                 {
                                     StringBuilder SbT = new StringBuilder();
