@@ -364,7 +364,7 @@ Order by FinalDate;",
                 // The cancelled-invoice table is looked up from another DAL's book name, so both
                 // DALs must use the same connection.
                 string cancelados = m_dbMaestra_DAL.GetHeaderTableName(m_gMaestraSAT_DAL.BookName);
-                string filtro_uuid = string.IsNullOrEmpty(UUIDs) ? string.Empty : string.Format("and gmS.UUIDSAT in ({0})");
+                string filtro_uuid = string.IsNullOrEmpty(UUIDs) ? string.Empty : string.Format("and UUIDSAT in ({0})", UUIDs);
                 // The dates are built without zero padding, for example 2024-3-5.
                 string fhaIni = string.Format("{0}-{1}-{2}", StartDate.Year, StartDate.Month, StartDate.Day);
                 string fhaFn = string.Format("{0}-{1}-{2}", EndDate.Year, EndDate.Month, EndDate.Day);
