@@ -134,8 +134,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     Fields.Add(new CLS_FieldValues("UUIDSAT", ValesDeDespensa.UUID, ModEnums.FieldType.Text));
 
                     List<List<CLS_FieldValues>> _child = new List<List<CLS_FieldValues>>();
-                    // Detalles must not be null, or the loop throws and the error is rethrown with
-                    // only its message.
+                    // Detalles must not be null, or the loop throws and the error is rethrown.
                     foreach (CLS_ValesDeDespensaDET_Info item in ValesDeDespensa.Detalles)
                     {
                         List<CLS_FieldValues> Child_Fields = new List<CLS_FieldValues>();
@@ -157,9 +156,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     }
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                throw new Exception(ex.Message);
+                throw;
             }
             return 0;
         }
@@ -184,7 +183,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     Fields.Add(new CLS_FieldValues("UUIDSAT", ValesDeDespensa.UUID, ModEnums.FieldType.Text));
 
                     List<List<CLS_FieldValues>> _child = new List<List<CLS_FieldValues>>();
-                    foreach (CLS_ValesDeDespensaDET_Info item in ValesDeDespensa.Detalles)
+                    foreach (CLS_ValesDeDespensaDET_Info item in ValesDeDespensa.Detalles ?? new List<CLS_ValesDeDespensaDET_Info>())
                     {
                         List<CLS_FieldValues> Child_Fields = new List<CLS_FieldValues>();
                         Child_Fields.Add(new CLS_FieldValues("identificadorSAT", item.identificador, ModEnums.FieldType.Text));
@@ -255,9 +254,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             }
             catch
             {
-                // Any error and an empty result both give null, so callers cannot tell the two
-                // cases apart.
-                return null;
+                // Without a detail table the query is empty and gives null; any other error is
+                // rethrown.
+                if (string.IsNullOrEmpty(SQLSTR))
+                {
+                    return null;
+                }
+                throw;
             }
             return null;
         }
