@@ -38,6 +38,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             StringBuilder Strings = new StringBuilder();
             DataTable ReturnDt;
             string m_lstUUids = string.Empty;
+            List<DataRow> filasExportadas = new List<DataRow>();
             OracleConnection connectionOracle = new OracleConnection(
                 string.Format("Data Source=(DESCRIPTION=(ADDRESS=(PROTOCOL={0})(HOST={1})(PORT={2}))(CONNECT_DATA=(SERVICE_NAME={3})));User Id = {4}; Password = {5}; Connection Timeout=60; ",
                 m_protocolo, m_Servidor, m_puerto, m_Service_Name, m_usuario, m_password)
@@ -78,14 +79,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         {
                             linea++;
                             SP.SetWaitFormDescription("Exportando " + linea.ToString() + " de " + DT_Aud.Rows.Count.ToString());
-                            _DR_Aud["Exportado"] = "Exportado";
+                            filasExportadas.Add(_DR_Aud);
                             DataRow _DR = DataSetInsert.Tables[TablaCancelaciones].NewRow();
                             _DR["FACT_UUID"] = _DR_Aud["UUIDSAT"].ToString();
                             // FACT_FCARGA is the load date written as yyyyMMdd, for example
                             // 20240305. FACT_HCARGA below is the time as HHmmss, for example
                             // 093007.
                             _DR["FACT_FCARGA"] = DateTime.Today.Year.ToString() + DateTime.Today.Month.ToString().PadLeft(2, '0') + DateTime.Today.Day.ToString().PadLeft(2, '0');
-                            _DR["FACT_HCARGA"] = DateTime.Now.Hour.ToString().PadLeft(2, '0') + DateTime.Now.Minute.ToString().PadLeft(2, '0') + DateTime.Now.Second.ToString().PadLeft(2, '0');
+                            _DR["FACT_HCARGA"] = DateTime.Now.ToString("HHmmss");
                             // FechaNum comes from GetStructureFenreVik as yyyyMMdd, or '00000000'
                             // when there is no cancellation date.
                             _DR["FACT_FCANC"] = _DR_Aud["FechaNum"].ToString();
@@ -125,11 +126,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         // The total in the progress text counts every row in DT_Aud, not only the
                         // rows still to export.
                         SP.SetWaitFormDescription("Exportando " + linea2.ToString() + " de " + DT_Aud.Rows.Count.ToString());
-                        _DR_Aud["Exportado"] = "Exportado";
+                        filasExportadas.Add(_DR_Aud);
                         DataRow _DR = DataSetInsert.Tables[TablaCancelaciones].NewRow();
                         _DR["FACT_UUID"] = _DR_Aud["UUIDSAT"].ToString();
                         _DR["FACT_FCARGA"] = DateTime.Today.Year.ToString() + DateTime.Today.Month.ToString().PadLeft(2, '0') + DateTime.Today.Day.ToString().PadLeft(2, '0');
-                        _DR["FACT_HCARGA"] = DateTime.Now.Hour.ToString().PadLeft(2, '0') + DateTime.Now.Minute.ToString().PadLeft(2, '0') + DateTime.Now.Second.ToString().PadLeft(2, '0');
+                        _DR["FACT_HCARGA"] = DateTime.Now.ToString("HHmmss");
                         _DR["FACT_FCANC"] =  _DR_Aud["FechaNum"].ToString();
                         DataSetInsert.Tables[TablaCancelaciones].Rows.Add(_DR);
                     }
@@ -147,6 +148,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     OracleTransaction.Rollback();
                     connectionOracle.Close();
                     throw new Exception(ex.Message);
+                }
+                foreach (DataRow _DR_Exp in filasExportadas)
+                {
+                    _DR_Exp["Exportado"] = "Exportado";
                 }
                 connectionOracle.Dispose();
                 return DT_Aud;
