@@ -273,8 +273,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sentencias.AppendLine(string.Format("DECLARE @V_UUIDREL AS NVARCHAR(MAX)"));
                 sentencias.AppendLine(string.Format("DECLARE @V_UUID AS NVARCHAR(MAX)"));                
                 // Builds the first day of the given month from the numbers, for example 2023 and 7
-                // give 2023-7-01. A month outside 1 to 12 makes the cast fail in SQL.
-                sentencias.AppendLine(string.Format("SET @DATEINITIAL=CAST(CAST({0} AS NVARCHAR(4)) + '-' + CAST({1} AS NVARCHAR(2)) + '-' + '01' AS DATETIME)", Anio, Mes));
+                // give 20230701. A month outside 1 to 12 makes the cast fail in SQL.
+                sentencias.AppendLine(string.Format("SET @DATEINITIAL=CAST(CAST({0} AS NVARCHAR(4)) + RIGHT('0' + CAST({1} AS NVARCHAR(2)), 2) + '01' AS DATETIME)", Anio, Mes));
                 // Relations holding exactly one UUID (36 characters) go straight into
                 // #RELACIONADOS. Only relation types 01 and 03 stamped on or after the first of
                 // the month are kept.
