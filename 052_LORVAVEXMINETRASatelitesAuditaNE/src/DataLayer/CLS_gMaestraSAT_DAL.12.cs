@@ -524,7 +524,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 oMAESTRA.ConnectionString = ConnectionString;
                 HeaderTableName = oMAESTRA.GetHeaderTableName(BookName);
 
-                if (!string.IsNullOrWhiteSpace(BookName))
+                if (!string.IsNullOrWhiteSpace(HeaderTableName))
                 {
                     #region SQL
 
