@@ -231,6 +231,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.AppendLine("select @cve_enc = scope_identity();");
             SQLString.AppendLine("update dbconf_bloq set fol_act = fol_act + 1 where cve_bloq = @BookId");
             SQLString.AppendLine("end");
+            SQLString.AppendLine(string.Format("DELETE FROM {0} WHERE {1} IN (SELECT IDDET FROM {2} WHERE {3} = @IdComprobante)", ImpuestosProductoTableName, nameof(o.IdDetalle), ComprobanteDetailTableName, "Num_Doc"));
             SQLString.AppendLine(string.Format("delete {0} where {1} = @IdComprobante", ComprobanteDetailTableName, "Num_Doc"));
             System.Data.DataTable dataTable;
             if (ComprobanteInfo.Detalle != null && ComprobanteInfo.Detalle.Count > 0)
@@ -259,7 +260,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     SQLString.Append(string.Format("{0},'{1}','{2}',", item.Ret_Base, EscapeSqlLiteral(item.Ret_Impuesto), EscapeSqlLiteral(item.Ret_TipoFactor)));
                     SQLString.Append(string.Format("{0},{1});", item.Ret_TasaoCuota, item.Ret_Importe));
                     SQLString.AppendLine("select @IdDetalle = scope_identity();");
-                    SQLString.AppendLine(string.Format("DELETE FROM {0} WHERE {1} = @IdDetalle", ImpuestosProductoTableName, nameof(o.IdDetalle)));
                     if (item.Impuesto != null && item.Impuesto.Count > 0)
                     {
                         foreach (LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.CLS_ImpuestoProducto_Info _impuestoProductoInfo in item.Impuesto)
