@@ -105,7 +105,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sb.AppendLine("end");
             sb.AppendLine("else");
             sb.AppendLine("begin");
-            sb.AppendLine(String.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'",BookName));
+            sb.AppendLine(String.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'",BookName));
 
             sb.AppendLine("INSERT INTO gMaestraSat ( ");
             sb.Append(FieldNames.FechaTimbrado + "," + FieldNames.Folio + "," + FieldNames.Origen + "," + FieldNames.IdPDF + "," + FieldNames.RazonSocialEmisor + ",");
