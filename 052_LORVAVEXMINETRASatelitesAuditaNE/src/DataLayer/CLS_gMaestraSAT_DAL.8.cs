@@ -278,8 +278,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     {
                         if (n.Receptor != null && n.Version == "1.2")
                         {
-                            ComprobanteNomina.total = n.TotalPercepciones - n.TotalDeducciones;
-                            ComprobanteNomina.subTotal = n.TotalPercepciones;
+                            ComprobanteNomina.total = (n.TotalPercepciones + n.TotalOtrosPagos) - n.TotalDeducciones;
+                            ComprobanteNomina.subTotal = n.TotalPercepciones + n.TotalOtrosPagos;
                             String query = BuildNomina12String(MaestraInfo, ComprobanteHeaderTableName, n, gReciboSATTablename, ComprobanteNomina);
                             sb.AppendLine(query);
                         }
