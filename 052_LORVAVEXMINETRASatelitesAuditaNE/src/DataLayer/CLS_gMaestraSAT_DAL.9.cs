@@ -235,7 +235,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sb.AppendLine(string.Format("SET @ANIO ={0}", ANIO));
                 sb.AppendLine(string.Format("SET @MES ={0}", MES));
                 sb.AppendLine(string.Format("SET @PORFECHATIMBRADO ={0}", FILTROFECHA));
-                sb.AppendLine(string.Format("SET @ORIGEN ='{0}'", ORIGEN));
+                sb.AppendLine(string.Format("SET @ORIGEN ='{0}'", QuoteOrigenList(ORIGEN).Replace("'", "''")));
 
                 sb.AppendLine("CREATE TABLE #RESULT(IDGMAESTRA INT, UUID NVARCHAR(50) NOT NULL UNIQUE, ORIGEN NVARCHAR(50), TIPOCOMPROBANTE NVARCHAR(50), SERIE NVARCHAR(50), FOLIO NVARCHAR(50), RFC NVARCHAR(30), RAZONSOCIAL NVARCHAR(300), FECHATIMBRADO DATETIME, FECHAFACTURACION DATETIME, SUBTOTAL FLOAT, IVA FLOAT, TOTAL FLOAT, MONEDA NVARCHAR(50), TIPOCAMBIO FLOAT, ESTATUSSAT NVARCHAR(50), ESTATUSEMPRESA NVARCHAR(50), ESTATUSINTERNO NVARCHAR(100))");
                 sb.AppendLine("SET @QUERY = N'");
@@ -267,6 +267,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
                 throw new System.Exception(ex.Message);
             }
+        }
+
+        private static string QuoteOrigenList(string origen)
+        {
+            if (origen == null) return string.Empty;
+            return string.Join(",", origen.Split(',').Select(x => "'" + x.Trim().Trim('\'').Replace("'", "''") + "'"));
         }
 
         public DataTable GetFacturasCanceladasFenreVik(string FHAINI, string FHAFIN, bool Verificar, string TipoComprobante,string RFCEmpresa,string ConexionExporacion, int IdConf)
