@@ -511,12 +511,21 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
             try
             {
                 System.Data.DataSet DSConciliacionPagos = new System.Data.DataSet();
-                string Query = string.Format("SELECT * FROM {0}", this.HeaderTableName);
+                string Filtro = string.Empty;
+                if (!String.IsNullOrEmpty(Tipo))
+                {
+                    Filtro += " AND ENC.OrigenComprobante = '" + EscapeSqlValue(Tipo) + "'";
+                }
+                if (!String.IsNullOrEmpty(inicio) && !String.IsNullOrEmpty(final))
+                {
+                    Filtro += " AND CAST(ENC.FechaPago AS DATE) BETWEEN CAST('" + EscapeSqlValue(inicio) + "' AS DATE) AND CAST('" + EscapeSqlValue(final) + "' AS DATE)";
+                }
+                string Query = string.Format("SELECT ENC.* FROM {0} ENC WHERE 1 = 1{1}", this.HeaderTableName, Filtro);
 
                 DSConciliacionPagos.Tables.Add(SqlHelper.ExecuteDatatable(Query, this.ConnectionString));
                 DSConciliacionPagos.Tables[0].TableName = "Pagos";
 
-                Query = string.Format("SELECT * FROM {0}", this.DetailTableName);
+                Query = string.Format("SELECT DET.* FROM {0} DET INNER JOIN {1} ENC ON ENC.NUM_DOC = DET.NUM_DOC WHERE 1 = 1{2}", this.DetailTableName, this.HeaderTableName, Filtro);
                 DSConciliacionPagos.Tables.Add(SqlHelper.ExecuteDatatable(Query, this.ConnectionString));
                 DSConciliacionPagos.Tables[1].TableName = "Facturas";
 
@@ -1359,7 +1368,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                                             string PagoMonedaSAT = Convert.ToString(row["MonedaSAT"]).Trim().ToUpper();
                                             string FactMonedaSAT = Convert.ToString(row["MonedaDRSAT"]).Trim().ToUpper();
 
-                                            if (PagoMoneda != FactMoneda)
+                                            if (PagoMoneda != FactMoneda && iPagado != 0)
                                             {
                                                 // When the payment and invoice currencies differ,
                                                 // the effective rate is MontoPago divided by the
@@ -1877,6 +1886,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 row["ExisteSAT"] = true;
                 row["DatosCorrectos"] = 1;
 
+                if (!String.IsNullOrEmpty(row["Plantillas"].ToString()))
+                {
+                    row["Plantillas"] += ",";
+                }
+
                 switch (numero)
                 {
                     case 1:
@@ -1919,8 +1933,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                         break;
                 }
 
-                // The trailing comma is trimmed each time, so the next call appends after the
-                // trimmed list.
+                // The trailing comma is trimmed each time, and the next call adds a separator
+                // before appending.
                 if (!String.IsNullOrEmpty(row["Plantillas"].ToString()))
                 {
                     row["Plantillas"] = row["Plantillas"].ToString().Remove(row["Plantillas"].ToString().Length - 1, 1);
