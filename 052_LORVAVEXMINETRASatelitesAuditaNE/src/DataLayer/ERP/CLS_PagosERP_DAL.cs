@@ -637,7 +637,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                                     decimal TipoCambio2 = string.IsNullOrEmpty(row["TipoCambioDRSAT"].ToString()) ? 1m : System.Convert.ToDecimal(row["TipoCambioDRSAT"].ToString().Trim());
                                     decimal pv1 = TipoCambio1 > 0 ? TipoCambio1 * monto1 : monto1;
                                     decimal pv2 = TipoCambio2 > 0 ? TipoCambio2 * monto2 : monto2;
-                                    row["Dif_Factura"] = Math.Abs(pv1 - pv2);
+                                    row["Dif_Pago"] = Math.Abs(pv1 - pv2);
                                     if (pv1 != pv2 && diferenciaPermitida < Math.Abs(pv1 - pv2))
                                     {
                                         Errores += "Importes Pagado no coinciden| ";
@@ -1126,6 +1126,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
 
                 int index = 0;
                 int numBaja = 0;
+                int omitidos = 0;
                 CLS_gMaestraSAT_DAL cLS_GMaestraSAT = new CLS_gMaestraSAT_DAL();
                 IdPagosERP = cLS_GMaestraSAT.GetFolioOnly(BookName);
 
@@ -1138,15 +1139,22 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     if (contador < limitador)//para no llenar la tabla temporal mas de "limitador" , de lo contrario saca error del inserbulk
                     {
                         CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWSPLASH", MssgGral = "Por favor espere...", MssgDet = string.Format("Importando: {0} de {1}", index, TablaTemporal.Rows.Count) });
+                        bool omitir = false;
                         if (Convert.ToBoolean(Row["HasError"]))
                         {
                             numBaja = numBaja + 1;
                             if (Row["Observaciones"].ToString().Contains("Valores incompletos") || Row["Observaciones"].ToString().Contains("RFC no pertenece a la empresa"))
-                                continue;
+                            {
+                                omitir = true;
+                                omitidos++;
+                            }
                         }
-                        System.Threading.Thread.Sleep(1);
-                        AddRow(ref dtPagos, Row, contador);
-                        contador++;
+                        if (!omitir)
+                        {
+                            System.Threading.Thread.Sleep(1);
+                            AddRow(ref dtPagos, Row, contador);
+                            contador++;
+                        }
                     }
                     if (contador == limitador || TablaTemporal.Rows.Count == index + 1)
                     {
@@ -1160,7 +1168,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     index++;
                 }
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
-                return index;
+                return index - omitidos;
             }
             catch (Exception ex)
             {
@@ -1179,6 +1187,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
 
                 int index = 0;
                 int numBaja = 0;
+                int omitidos = 0;
                 CLS_gMaestraSAT_DAL cLS_GMaestraSAT = new CLS_gMaestraSAT_DAL();
                 IdPagosERP = cLS_GMaestraSAT.GetFolioOnly(BookName);
 
@@ -1191,15 +1200,22 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     if (contador < limitador)//para no llenar la tabla temporal mas de "limitador" , de lo contrario saca error del inserbulk
                     {
                         CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWSPLASH", MssgGral = "Por favor espere...", MssgDet = string.Format("Importando: {0} de {1}", index, TablaTemporal.Rows.Count) });
+                        bool omitir = false;
                         if (Convert.ToBoolean(Row["HasError"]))
                         {
                             numBaja = numBaja + 1;
                             if (Row["Observaciones"].ToString().Contains("Valores incompletos") || Row["Observaciones"].ToString().Contains("RFC no pertenece a la empresa"))
-                                continue;
+                            {
+                                omitir = true;
+                                omitidos++;
+                            }
                         }
-                        System.Threading.Thread.Sleep(1);
-                        AddRow(ref dtPagos, Row, contador);
-                        contador++;
+                        if (!omitir)
+                        {
+                            System.Threading.Thread.Sleep(1);
+                            AddRow(ref dtPagos, Row, contador);
+                            contador++;
+                        }
                     }
                     if (contador == limitador || TablaTemporal.Rows.Count == index + 1)
                     {
@@ -1213,7 +1229,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     index++;
                 }
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
-                return index;
+                return index - omitidos;
             }
             catch (Exception ex)
             {
@@ -1259,6 +1275,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     catch (Exception ex)
                     {
                         Console.WriteLine(ex.Message);
+                        throw;
                     }
                 }
             }
@@ -1333,6 +1350,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     catch (Exception ex)
                     {
                         Console.WriteLine(ex.Message);
+                        throw;
                     }
                 }
             }
@@ -1457,12 +1475,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 else row["HasError"] = false;
                 if (Row["MetodoPago"] != null) row["MetodoPago"] = Row["MetodoPago"].ToString();
                 if (Row["Comentarios"] != null) row["Comentarios"] = Row["Comentarios"].ToString();
-                if (Row["ObjetoImpDR"] != null) row["ObjetoImpDR"] = Row["ObjetoImpDR"].ToString();
+                // The payment layout loaded from files has no ObjetoImpDR column.
+                if (Row.Table.Columns.Contains("ObjetoImpDR") && Row["ObjetoImpDR"] != null) row["ObjetoImpDR"] = Row["ObjetoImpDR"].ToString();
                 dtPagos.Rows.Add(row);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                throw new Exception(string.Format("AddRow: {0}", ex.Message));
             }
         }
 
@@ -1525,7 +1544,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
             
             string comandoSQL = string.Empty;
             
-            comandoSQL = String.Format("SELECT TOP 1 * FROM {0} WHERE ORIGENCOMPROBANTE = {1};", HeaderTableName, tipo);
+            comandoSQL = String.Format("SELECT TOP 1 * FROM {0} WHERE ORIGENCOMPROBANTE = '{1}';", HeaderTableName, EscaparTexto(tipo));
             return Convert.ToBoolean(SqlHelper.ExecuteScalar(comandoSQL, ConnectionString));
         }
 
