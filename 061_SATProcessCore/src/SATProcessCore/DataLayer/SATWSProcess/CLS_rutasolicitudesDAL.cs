@@ -57,9 +57,9 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 // the process; it has no effect across processes.
                 lock (LockObject)
                 {
-                    // The status goes in by its enum name between quotes; only the first matching
-                    // row is returned, and null when none exists.
-                    var dt = SqlHelper.ExecuteDatatable($"SELECT * FROM {HeaderTableName} WHERE estatus = '{estatus}';", ConnectionString);
+                    // The status goes in by its integer value, as Insert and Update write it; only
+                    // the first matching row is returned, and null when none exists.
+                    var dt = SqlHelper.ExecuteDatatable($"SELECT * FROM {HeaderTableName} WHERE estatus = '{(int)estatus}';", ConnectionString);
                     if (dt != null && dt.Rows.Count > 0)
                     {
                         return GetEntityObject(dt.Rows[0]);
@@ -135,11 +135,11 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     // returns null.
                     sql.AppendLine("select @prioridad=prioridad from " + HeaderTableName + " WHERE estatus=@estatus and accion=@accion");
                     sql.AppendLine("set @prioridad=@prioridad+1");
-                    sql.AppendLine("select estatus,estatusN,accion,resultado,prioridad,intentos from " + HeaderTableName + " where estatus=@estatus and prioridad=@prioridad");
+                    sql.AppendLine("select NUM_DOC,estatus,estatusN,accion,resultado,prioridad,intentos,Tipo_Intento,Total_Intentos from " + HeaderTableName + " where estatus=@estatus and prioridad=@prioridad");
                     sql.AppendLine("end");
                     sql.AppendLine("else");
                     sql.AppendLine("begin");
-                    sql.AppendLine("select estatus,estatusN,accion,resultado,prioridad,intentos from " + HeaderTableName + " where @estatus=estatus and @accion=accion");
+                    sql.AppendLine("select NUM_DOC,estatus,estatusN,accion,resultado,prioridad,intentos,Tipo_Intento,Total_Intentos from " + HeaderTableName + " where @estatus=estatus and @accion=accion");
                     sql.AppendLine("end");
                     sql.AppendLine("end");
                     sql.AppendLine("else");
@@ -230,8 +230,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 lock (LockObject)
                 {
                     // NUM_DOC > 0 leaves out routes soft-deleted by Delete. The status is compared
-                    // as its integer value, while GetEntityObject(estatus) compares the enum name,
-                    // so the two lookups rely on different column formats.
+                    // as its integer value, as in GetEntityObject(estatus).
                     var dt = SqlHelper.ExecuteDatatable($"SELECT * FROM {HeaderTableName} WHERE NUM_DOC > 0 AND estatus = {((int)estatusA)}", ConnectionString, 999);
                     if (dt != null && dt.Rows.Count > 0)
                     {
