@@ -114,12 +114,12 @@ namespace SATProcessCore.Global
                 // and the catch below logs the error to file.
                 if (!EventLog.SourceExists(SourceEvent))
                     EventLog.CreateEventSource(SourceEvent, SourceEvent);
-                EventLog eventLog = new EventLog(global::SATProcessCore.Properties.Resources.EventRegisterName)
+                using (EventLog eventLog = new EventLog(global::SATProcessCore.Properties.Resources.EventRegisterName)
                 {
                     Source = global::SATProcessCore.Properties.Resources.EventSource,
                     Log = global::SATProcessCore.Properties.Resources.EventRegisterName,
-                };
-                eventLog.WriteEntry(msg, EntryType, EventId);
+                })
+                    eventLog.WriteEntry(msg, EntryType, EventId);
                 return true;
             }
             catch (Exception ex)
