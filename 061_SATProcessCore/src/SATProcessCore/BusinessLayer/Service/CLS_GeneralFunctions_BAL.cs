@@ -57,8 +57,8 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
                 // Source and Log must match the registration above. If the source is already bound
                 // to a different log, WriteEntry throws.
-                EventLog el = new EventLog(Resources.EventRegisterName) { Source = Resources.EventSource, Log = Resources.EventRegisterName };
-                el.WriteEntry(msg, EntryType, EventId);
+                using (EventLog el = new EventLog(Resources.EventRegisterName) { Source = Resources.EventSource, Log = Resources.EventRegisterName })
+                    el.WriteEntry(msg, EntryType, EventId);
                 return true;
             }
             catch (Exception ex)
@@ -98,22 +98,24 @@ namespace SATProcessCore.BusinessLayer.Service
                 {
                     throw new Exception("No se encontró SATProcessService.exe reinstale o actualice a una versión mas actual.");
                 }
-                Process p = new Process();
-                p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-                p.StartInfo.FileName = "sc.exe";
-                // sc.exe needs no space before the '=' and one space after it in binpath= and
-                // start=. Quotes are removed from the project name and TipoServicio so they cannot
-                // close the quoted displayname early.
-                p.StartInfo.Arguments = "create " + ServiceName + " binpath=\"" + CLS_GeneralFunctions_BAL.servicePath + "\" start=auto "
-                    + "displayname=\"SATProcessService (" + (LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectName ?? string.Empty).Replace("\"", string.Empty) + " - " + (CLS_GeneralFunctions_BAL.TipoServicio ?? string.Empty).Replace("\"", string.Empty) + ")\"";
-                // The "runas" verb only takes effect when UseShellExecute is true, which is the
-                // default on .NET Framework. It asks for elevation, and the UAC prompt can make
-                // Start throw if the user cancels it.
-                p.StartInfo.Verb = "runas";
-                p.Start();
-                // The exit code of sc.exe is never read. Success is judged only by the check that
-                // follows.
-                p.WaitForExit();
+                using (Process p = new Process())
+                {
+                    p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
+                    p.StartInfo.FileName = "sc.exe";
+                    // sc.exe needs no space before the '=' and one space after it in binpath=,
+                    // start= and displayname=. Quotes are removed from the project name and
+                    // TipoServicio so they cannot close the quoted displayname early.
+                    p.StartInfo.Arguments = "create " + ServiceName + " binpath= \"" + CLS_GeneralFunctions_BAL.servicePath + "\" start= auto "
+                        + "displayname= \"SATProcessService (" + (LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectName ?? string.Empty).Replace("\"", string.Empty) + " - " + (CLS_GeneralFunctions_BAL.TipoServicio ?? string.Empty).Replace("\"", string.Empty) + ")\"";
+                    // The "runas" verb only takes effect when UseShellExecute is true, which is the
+                    // default on .NET Framework. It asks for elevation, and the UAC prompt can make
+                    // Start throw if the user cancels it.
+                    p.StartInfo.Verb = "runas";
+                    p.Start();
+                    // The exit code of sc.exe is never read. Success is judged only by the check that
+                    // follows.
+                    p.WaitForExit();
+                }
 
                 // The command can fail without raising an error, so installation is confirmed by
                 // looking the service up again.
@@ -138,13 +140,15 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
 
                 string ServiceName = $"{CLS_GeneralFunctions_BAL.ServiceName}${LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode}";
-                Process p = new Process();
-                p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-                p.StartInfo.FileName = "sc.exe";
-                p.StartInfo.Arguments = "delete " + ServiceName;
-                p.StartInfo.Verb = "runas";
-                p.Start();
-                p.WaitForExit();
+                using (Process p = new Process())
+                {
+                    p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
+                    p.StartInfo.FileName = "sc.exe";
+                    p.StartInfo.Arguments = "delete " + ServiceName;
+                    p.StartInfo.Verb = "runas";
+                    p.Start();
+                    p.WaitForExit();
+                }
                 // sc delete only marks the service for deletion. The entry can stay while a handle
                 // to it is still open or the service is still running, and in that case this check
                 // throws.
@@ -169,15 +173,17 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
 
                 string ServiceName = $"{CLS_GeneralFunctions_BAL.ServiceName}${LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode}";
-                Process p = new Process();
-                p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-                p.StartInfo.FileName = "sc.exe";
-                p.StartInfo.Arguments = "start " + ServiceName;
-                p.StartInfo.Verb = "runas";
-                p.Start();
-                // The call returns once sc.exe exits, and the service may still be starting at
-                // that point. Callers that need the final state should poll IsServiceRunning.
-                p.WaitForExit();
+                using (Process p = new Process())
+                {
+                    p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
+                    p.StartInfo.FileName = "sc.exe";
+                    p.StartInfo.Arguments = "start " + ServiceName;
+                    p.StartInfo.Verb = "runas";
+                    p.Start();
+                    // The call returns once sc.exe exits, and the service may still be starting at
+                    // that point. Callers that need the final state should poll IsServiceRunning.
+                    p.WaitForExit();
+                }
             }
             catch (Exception ex) { throw ex; }
         }
@@ -195,15 +201,17 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
 
                 string ServiceName = $"{CLS_GeneralFunctions_BAL.ServiceName}${LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode}";
-                Process p = new Process();
-                p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-                p.StartInfo.FileName = "sc.exe";
-                p.StartInfo.Arguments = "stop " + ServiceName;
-                p.StartInfo.Verb = "runas";
-                p.Start();
-                // sc stop only sends the request, so the service can still be stopping when this
-                // returns.
-                p.WaitForExit();
+                using (Process p = new Process())
+                {
+                    p.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
+                    p.StartInfo.FileName = "sc.exe";
+                    p.StartInfo.Arguments = "stop " + ServiceName;
+                    p.StartInfo.Verb = "runas";
+                    p.Start();
+                    // sc stop only sends the request, so the service can still be stopping when this
+                    // returns.
+                    p.WaitForExit();
+                }
             }
             catch (Exception ex) { throw ex; }
         }
