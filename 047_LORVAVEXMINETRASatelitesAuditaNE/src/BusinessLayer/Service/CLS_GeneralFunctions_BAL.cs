@@ -44,9 +44,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 {//In case it not exists it is created one
                     EventLog.CreateEventSource(Resources.EventSource, Resources.EventRegisterName);
                 }
-                EventLog myLog = 
-                    new EventLog(Resources.EventRegisterName) { Source = Resources.EventSource, Log = Resources.EventRegisterName };
-                myLog.WriteEntry(msg, EntryType, EventId);
+                using (EventLog myLog = 
+                    new EventLog(Resources.EventRegisterName) { Source = Resources.EventSource, Log = Resources.EventRegisterName })
+                    myLog.WriteEntry(msg, EntryType, EventId);
                 return true;
             }
             catch (Exception ex)
@@ -88,17 +88,19 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 #region Install Service
 
-                Process process = new Process();
-                process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
-                process.StartInfo.FileName = "sc.exe";
-                // sc.exe needs a space after "binpath=" and "start=". The result is checked only
-                // through IsServiceInstalled afterwards, not through the exit code.
-                process.StartInfo.Arguments = "create " + ServiceInstanceName + " binpath=\"" + servicePath + "\" start=auto displayname=\"AuditaNetService (" + CONFIG.ProjectName + ")\"";
-                // "runas" asks for elevation only when UseShellExecute is true, which is the .NET
-                // Framework default.
-                process.StartInfo.Verb = "runas";
-                process.Start();
-                process.WaitForExit();
+                using (Process process = new Process())
+                {
+                    process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
+                    process.StartInfo.FileName = "sc.exe";
+                    // sc.exe needs a space after "binpath=", "start=" and "displayname=". The result
+                    // is checked only through IsServiceInstalled afterwards, not through the exit code.
+                    process.StartInfo.Arguments = "create " + ServiceInstanceName + " binpath= \"" + servicePath + "\" start= auto displayname= \"AuditaNetService (" + CONFIG.ProjectName + ")\"";
+                    // "runas" asks for elevation only when UseShellExecute is true, which is the .NET
+                    // Framework default.
+                    process.StartInfo.Verb = "runas";
+                    process.Start();
+                    process.WaitForExit();
+                }
 
                 if (!IsServiceInstalled())
                     throw new Exception("El servicio no se a instalado correctamente.\nFavor de reintentar.");
@@ -123,7 +125,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 #region Uninstall Service
 
-                Process process = new Process()
+                using (Process process = new Process()
                 {
                     StartInfo =
                 {
@@ -132,9 +134,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     Arguments = "delete " + ServiceInstanceName,
                     Verb = "runas"
                 }
-                };
-                process.Start();
-                process.WaitForExit();
+                })
+                {
+                    process.Start();
+                    process.WaitForExit();
+                }
 
                 // sc delete can leave the service in place until it stops. When that happens, this
                 // check reports a failure even though the delete was accepted.
@@ -160,7 +164,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 string ServiceInstanceName = $"{ServiceName}${CONFIG.ProjectCode}";
                 #region Start Service
 
-                Process process = new Process()
+                using (Process process = new Process()
                 {
                     StartInfo =
                 {
@@ -169,11 +173,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     Arguments = "start " + ServiceInstanceName,
                     Verb = "runas"
                 }
-                };
-                // No status check follows start or stop. Use IsServiceRunning or IsServiceStopped
-                // to confirm the result.
-                process.Start();
-                process.WaitForExit();
+                })
+                {
+                    // No status check follows start or stop. Use IsServiceRunning or IsServiceStopped
+                    // to confirm the result.
+                    process.Start();
+                    process.WaitForExit();
+                }
                 #endregion
             }
             catch (Exception ex)
@@ -194,7 +200,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 string ServiceInstanceName = $"{ServiceName}${CONFIG.ProjectCode}";
                 #region Stop Service
 
-                Process process = new Process()
+                using (Process process = new Process()
                 {
                     StartInfo =
                 {
@@ -203,9 +209,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     Arguments = "stop " + ServiceInstanceName,
                     Verb = "runas"
                 }
-                };
-                process.Start();
-                process.WaitForExit();
+                })
+                {
+                    process.Start();
+                    process.WaitForExit();
+                }
                 #endregion
             }
             catch (Exception ex)
