@@ -592,8 +592,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
 				return Convert.ToInt32(result);
 			}
-			catch (Exception)
+			catch (Exception exception)
 			{
+				Log("SaveRequestOnServer: " + exception.Message, false);
 				return -1;
 			}
 		}
