@@ -386,8 +386,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
 
                 return Convert.ToInt32(sId);
             }
-            catch (Exception)
+            catch (Exception Ex)
             {
+                Log("SaveRequestOnServer: " + Ex.Message, false);
                 return -1;
             }
         }
