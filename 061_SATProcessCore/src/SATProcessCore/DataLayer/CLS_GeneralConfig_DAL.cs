@@ -413,14 +413,15 @@ namespace SATProcessCore.DataLayer
         }
 
         /// <summary>
-        /// Sets VisualizarResumen to 1 only on live rows where it is still null, so values already
-        /// chosen are left untouched. Any failure returns 0 instead of throwing.
+        /// Sets VisualizarResumen to 1 when Enabled is true and 0 otherwise, only on live rows where
+        /// it is still null, so values already chosen are left untouched. Any failure returns 0
+        /// instead of throwing.
         /// </summary>
         public int UpdateFieldVisualizarResumen(bool Enabled)
         {
             try
             {
-                return (int)SqlHelper.ExecuteNonQuery($"UPDATE {BookName} SET VisualizarResumen = 1 WHERE NUM_DOC >0 AND VisualizarResumen IS NULL; SELECT @@RowCount ", ConnectionString);
+                return (int)SqlHelper.ExecuteNonQuery($"UPDATE {BookName} SET VisualizarResumen = {(Enabled ? 1 : 0)} WHERE NUM_DOC >0 AND VisualizarResumen IS NULL; SELECT @@RowCount ", ConnectionString);
             }
             catch
             {
