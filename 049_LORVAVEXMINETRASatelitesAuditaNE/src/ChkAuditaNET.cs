@@ -1351,10 +1351,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
         {
             if (Menus != null)
             {
-                // An existing entry is matched by caption alone, within the list fetched once at
+                // An existing entry is matched by caption and parent, within the list fetched once at
                 // the start of verifyAuditaNETMenu. Items created later in the same run are not in
-                // Menus, so a second call with the same caption creates another item.
-                CLS_MenuInfo m_menu = Menus.Find(x => x.OptionName == Caption);
+                // Menus, so a second call with the same caption and parent creates another item.
+                CLS_MenuInfo m_menu = Menus.Find(x => x.OptionName == Caption && x.ParentId == ParentId);
                 if (m_menu != null)
                 {
                     return m_menu.Id;
