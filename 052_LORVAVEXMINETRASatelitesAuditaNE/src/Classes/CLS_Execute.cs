@@ -660,8 +660,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
 
         /// <summary>
         /// Positions: [0] path, [1] overwrite, [2] keep files, then client, supplier, supplier
-        /// product, product, worker and worker product. Failures are kept in ErrorMessage and are
-        /// not thrown, so they never reach ExecuteOption's catch.
+        /// product, product, worker and worker product. Failures are thrown on, so they reach
+        /// ExecuteOption's catch.
         /// </summary>
         public void PerformIportarXMLManual(string Id, List<string> paramList, string args)
         {
@@ -863,7 +863,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
             }
             catch (Exception Ex)
             {
-                this.ErrorMessage = "Importarción_Manual: " + Ex.Message + " ";
+                throw new Exception("Importarción_Manual: " + Ex.Message);
             }
         }
 
