@@ -40,10 +40,7 @@ namespace AuditaNET.Classes
             //ruta de log a escribir los mensajes de error
             //mostrar mensajes en tiempo real
             //validar la configuracion
-            Configuracion = ShowFormTest();
-            // The configuration string comes from the second dialog, and the first result is
-            // overwritten. An empty result means the dialog closed without a result, so nothing is
-            // imported.
+            // An empty result means the dialog closed without a result, so nothing is imported.
             if (String.IsNullOrEmpty(Configuracion))
                 return;
             // The expected format is "file|logFolder|showMessages|saveMessages". With fewer than
@@ -221,15 +218,15 @@ namespace AuditaNET.Classes
                                 #endregion CFDi 3.3
                                 else
                                 {
-                                    // A load failure is ignored. comprobante32 then stays the
-                                    // empty instance created above, and the following calls
-                                    // receive that empty object.
+                                    // A load failure is passed on to the outer catch, so the
+                                    // empty instance created above is never processed or saved.
                                     try
                                     {
                                         comprobante32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(FileName);
                                     }
                                     catch (Exception)
                                     {
+                                        throw;
                                     }
 
 
@@ -777,9 +774,11 @@ namespace AuditaNET.Classes
             checkBox.Text = "Guardar mensajes durante el proceso [Ruta de Log]";
             form.Controls.Add(checkBox);
             // ShowDialog blocks until the form closes, so ResultLabel is read only after the user
-            // has finished.
+            // has finished; the form is disposed once the text is taken.
             form.ShowDialog();
-            return form.Controls["ResultLabel"].Text;
+            string result = form.Controls["ResultLabel"].Text;
+            form.Dispose();
+            return result;
         }
 
         #endregion
