@@ -42,10 +42,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             CLS_EstadoDeCuentaCombustibleInfo EstadoDeCuentaCombustibleInfo = new CLS_EstadoDeCuentaCombustibleInfo();
             string path = XMLFile_;
             string data;
-            // The dialog opens twice. Only the second result is kept, because the first value of
-            // data is overwritten on the next line.
             data = ShowFormTest("Overwite");
-            data = ShowFormTest("");
             // An empty result means the dialog was closed without a valid OK, because only
             // GenericButton_Click fills ResultLabel. Nothing is imported or logged in that case.
             if (string.IsNullOrEmpty(data))
@@ -192,13 +189,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             }
                             else
                             {
-                                // A load failure is ignored. compNewObject32 then stays the empty
-                                // object created above, and GetXMLInfo works with that.
+                                // A load failure is passed on to the outer catch, so the empty
+                                // object created above is never processed or saved.
                                 try
                                 {
                                     compNewObject32 = Guardata.Core.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(archivo);
                                 }
-                                catch { }
+                                catch { throw; }
                                 mst = ioXMLBAL.GetXMLInfo(mst, compNewObject32, bitacoraEntity);
                                 ioXMLBAL.SetImpuestoISH(ref mst, compNewObject32);
                                 gComprobanteInfo = Guardata.Core.BusinessLayer.CLS_IoXMLBAL.CreategComprobanteObject(gComprobanteInfo, compNewObject32, archivo);
@@ -793,8 +790,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             f.ShowDialog();
 
             // The form is looked up by control name after it has closed. This works because the
-            // form is not disposed before the lookup.
-            return f.Controls["ResultLabel"].Text;
+            // form is disposed only after the lookup.
+            string result = f.Controls["ResultLabel"].Text;
+            f.Dispose();
+            return result;
         }//Fin funcion
 
         void GenericTextBox_DoubleClick(object sender, EventArgs e)
