@@ -724,8 +724,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
             form.ShowDialog();
 
             // Controls are looked up by Name, so the names set above must match those used in the
-            // click handlers.
-            return form.Controls["ResultLabel"].Text;
+            // click handlers. The form is disposed once the text is taken.
+            string result = form.Controls["ResultLabel"].Text;
+            form.Dispose();
+            return result;
 
         }
 
