@@ -602,10 +602,11 @@ namespace AuditaNET.Classes
         {
             ExpiredTime = false;
             // A Windows Forms timer only ticks through the message loop. No Tick handler is
-            // attached here, and this loop blocks the thread, so ExpiredTime changes only if code
-            // outside this method sets it.
+            // attached here, and this loop blocks the thread, so the loop also stops once the
+            // five seconds have passed.
             ReadyTimer.Interval = 5000;
             ReadyTimer.Start();
+            DateTime deadline = DateTime.Now.AddMilliseconds(ReadyTimer.Interval);
 
             bool waiting = true;
 
@@ -613,7 +614,7 @@ namespace AuditaNET.Classes
             {
                 try
                 {
-                    if (ExpiredTime)
+                    if (ExpiredTime || DateTime.Now >= deadline)
                     {
                         return "Por error del SAT, el archivo no se descargó.";
                     }
