@@ -132,9 +132,8 @@ namespace AuditaNET.Classes
 
             try
             {
-                // Returns the session's SATProcess flags and dates. On any failure the catch
-                // returns an empty table with no columns, so callers must check Rows.Count before
-                // reading fields.
+                // Returns the session's SATProcess flags and dates. A failure is passed on to the
+                // caller with its own message.
                 string strSql = String.Format(
                                             "SELECT {0}," +
                                                    "{1}," +
@@ -154,10 +153,9 @@ namespace AuditaNET.Classes
                 myDataTable = SqlHelper.ExecuteDatatable(strSql, ConnectionString);
                 return myDataTable;
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-     
-                return myDataTable;
+                throw;
             }
         }
 
@@ -415,6 +413,7 @@ namespace AuditaNET.Classes
                 }
 
                 string sqlFechaCancelacion = string.Empty;
+                string TablaCFDISAT = gMaestraDAl.GetHeaderTableName("gMaestraSAT");
 
                 strSql =
                     string.Empty +
@@ -425,14 +424,14 @@ namespace AuditaNET.Classes
                     // inside one transaction, so either all of them are marked or none are.
                     foreach (string[] ss in UUIDs)
                     {
-                        // An empty ss[1] leaves FechaCancelacionSAT untouched. A non-empty value
-                        // is parsed with the current culture; if it cannot be parsed, Convert
-                        // throws before anything executes, the catch swallows it, and no UUID in
-                        // the list is updated. Each entry needs at least two elements.
-                        sqlFechaCancelacion = string.IsNullOrEmpty(ss[1]) ? "" : string.Format(", FechaCancelacionSAT = '{0}'", Convert.ToDateTime(ss[1].ToString().Trim()).ToString("yyyy-MM-dd H:mm:ss"));
+                        // The cancellation date is only written when ss[1] exists and parses
+                        // with the current culture. An entry without a usable date is still
+                        // marked cancelled, without the date.
+                        DateTime fechaCancelacion;
+                        sqlFechaCancelacion = (ss.Length < 2 || string.IsNullOrEmpty(ss[1]) || !DateTime.TryParse(ss[1].Trim(), out fechaCancelacion)) ? "" : string.Format(", FechaCancelacionSAT = '{0}'", fechaCancelacion.ToString("yyyy-MM-dd H:mm:ss"));
 
                         strSql +=
-                            string.Format("      UPDATE {0} SET CanceladoSAT=1,InformacionSAT='Cancelado', FechaCambioEstatusSAT = case when FechaCambioEstatusSAT is null then '{4}' else FechaCambioEstatusSAT end {6}  WHERE UUIDSAT='{5}' {3}", "gMaestraSat", FechaConFiltro, SesionId, "\n", System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss"), Funciones.sqlEscape(ss[0]), sqlFechaCancelacion);
+                            string.Format("      UPDATE {0} SET CanceladoSAT=1,InformacionSAT='Cancelado', FechaCambioEstatusSAT = case when FechaCambioEstatusSAT is null then '{4}' else FechaCambioEstatusSAT end {6}  WHERE UUIDSAT='{5}' {3}", TablaCFDISAT, FechaConFiltro, SesionId, "\n", System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss"), Funciones.sqlEscape(ss[0]), sqlFechaCancelacion);
                     }
 
                 strSql +=
