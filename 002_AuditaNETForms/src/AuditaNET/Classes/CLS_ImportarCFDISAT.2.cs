@@ -255,7 +255,7 @@ namespace AuditaNET.Classes
                         contFiles = 0;
                     }
 
-                    if (dtCFDIsDownloaded.Rows.Count > 0)
+                    if (contFiles > 0)
                     {
                         foreach (DataRow drFile in dtCFDIsDownloaded.Rows)
                         {
