@@ -2379,19 +2379,21 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 fechaTipo = TipoFecha.Equals("Fecha de Facturación") ? "FechaFacturacionSAT" : "FechaTimbradoSAT";
 
                 string queryString = string.Empty;
+                string gMaestraSAT = new CLS_MAESTRA() { ConnectionString = ConnectionString }.GetHeaderTableName("gMaestraSAT");
                 queryString += string.Format("BEGIN TRY {0}", "\n");
                 queryString += string.Format("  BEGIN TRANSACTION {0}", "\n");
 
                 foreach (string[] UUIDItem in UUIDs)
                 {
-                    // An empty date leaves FechaCancelacionSAT unchanged. This differs from
-                    // SetStatusByUUIDs, which sets it to null.
-                    string FechaCancelacion = string.IsNullOrEmpty(UUIDItem[1]) ? "" :
-                        string.Format(", FechaCancelacionSAT = '{0}'", Convert.ToDateTime(UUIDItem[1].ToString().Trim()).ToString("yyyy-MM-dd H:mm:ss"));
+                    // An empty or unparsable date leaves FechaCancelacionSAT unchanged. This
+                    // differs from SetStatusByUUIDs, which sets it to null.
+                    DateTime fechaCancelacion;
+                    string FechaCancelacion = (UUIDItem.Length < 2 || string.IsNullOrEmpty(UUIDItem[1]) || !DateTime.TryParse(UUIDItem[1].Trim(), out fechaCancelacion)) ? "" :
+                        string.Format(", FechaCancelacionSAT = '{0}'", fechaCancelacion.ToString("yyyy-MM-dd H:mm:ss"));
                     // Here the UUID must match exactly, unlike the prefix match in the static
                     // methods.
                     queryString += string.Format("      UPDATE {0} SET CanceladoSAT=1,InformacionSAT='Cancelado', FechaCambioEstatusSAT = case when FechaCambioEstatusSAT is null then '{4}' else FechaCambioEstatusSAT end {6} " +
-                                                " WHERE UUIDSAT='{5}' {3}", "gMaestraSat",
+                                                " WHERE UUIDSAT='{5}' {3}", gMaestraSAT,
                                                     fechaTipo,
                                                     SesionId,
                                                     "\n",
