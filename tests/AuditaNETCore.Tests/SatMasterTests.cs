@@ -124,6 +124,20 @@ namespace AuditaNETCore.Tests
             }
         }
 
+        [Fact]
+        public void TheCancelledVouchersOfAnImportAreMarkedInTheBooksMasterTable()
+        {
+            SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('gMaestraSAT', 0, 'SatCanc')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SatCanc (NUM_DOC INT, UUIDSAT NVARCHAR(50), CanceladoSAT BIT, InformacionSAT NVARCHAR(50), " +
+                "FechaCambioEstatusSAT DATETIME, FechaCancelacionSAT DATETIME)", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO SatCanc VALUES (7, 'U-7', 0, '', NULL, NULL)", cs);
+            var dal = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess.CLS_SATProcess_DAL { ConnectionString = cs };
+            dal.UpdatagMaestraCancelado(1, new System.Collections.Generic.List<string[]> { new[] { "U-7", "" } });
+            DataRow voucher = Assert.Single(SqlHelper.ExecuteDatatable("SELECT CanceladoSAT, InformacionSAT FROM SatCanc", cs).Rows.Cast<DataRow>());
+            Assert.True(Convert.ToBoolean(voucher["CanceladoSAT"]));
+            Assert.Equal("Cancelado", voucher["InformacionSAT"]);
+        }
+
         private static string[] Uuids(DataTable table)
         {
             var result = new string[table.Rows.Count];
