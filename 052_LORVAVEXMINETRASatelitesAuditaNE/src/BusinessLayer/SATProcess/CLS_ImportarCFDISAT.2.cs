@@ -439,7 +439,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                                     if (IsMISATIX)
                                     {
                                         //Solo si es MISATIX, Obtiene el Complemento adenda
-                                        numOrdenInfo = GetAddendanumOrden(oMaestra, numOrdenInfo);
+                                        numOrdenInfo = GetAddendanumOrden(oMaestra, new CLS_AddendaNumOrden_Info());
                                     }
                                     //Obtenemos el complemento de Vales de Despensaa
                                     oValesDeDespensa = GetComplementoValesDeDespensa(oMaestra);
@@ -468,7 +468,7 @@ string.Concat(ConfGeneralInfo.FolderFacturasEmitidas, "\\", SesionId.ToString(),
                                     if (IsMISATIX)
                                     {
                                         //Solo si es MISATIX, Obtiene el Complemento adenda
-                                        numOrdenInfo = GetAddendanumOrden(oMaestra, numOrdenInfo);
+                                        numOrdenInfo = GetAddendanumOrden(oMaestra, new CLS_AddendaNumOrden_Info());
                                     }
                                     //Obtenemos el complemento de Vales de Despensaa
                                     oValesDeDespensa = GetComplementoValesDeDespensa(oMaestra);
