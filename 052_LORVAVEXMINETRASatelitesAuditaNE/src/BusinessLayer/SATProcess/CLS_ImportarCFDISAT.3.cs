@@ -223,7 +223,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                                     if (IsMISATIX)
                                     {
-                                        addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, addendaNumOrdenInfo);
+                                        addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                     }
 
                                     complementoValesInfo = GetComplementoValesDeDespensa(gMaestraInfo);
@@ -253,7 +253,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                                     if (IsMISATIX)
                                     {
-                                        addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, addendaNumOrdenInfo);
+                                        addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                     }
 
                                     complementoValesInfo = GetComplementoValesDeDespensa(gMaestraInfo);
