@@ -339,7 +339,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                     UUIDActivo = gmaestraInfo.uuid;
                                     if (esMISATIX)
                                     {
-                                        addendanumOrden = GetAddendanumOrden(gmaestraInfo, addendanumOrden);
+                                        addendanumOrden = GetAddendanumOrden(gmaestraInfo, new CLS_AddendaNumOrden_Info());
                                     }
                                     complementoValesDeDespensa = GetComplementoValesDeDespensa(gmaestraInfo);
                                     if (ConfGeneralInfo.EstadoDeCuentaCombustible)
@@ -361,7 +361,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                     UUIDActivo = gmaestraInfo.uuid;
                                     if (esMISATIX)
                                     {
-                                        addendanumOrden = GetAddendanumOrden(gmaestraInfo, addendanumOrden);
+                                        addendanumOrden = GetAddendanumOrden(gmaestraInfo, new CLS_AddendaNumOrden_Info());
                                     }
                                     complementoValesDeDespensa = GetComplementoValesDeDespensa(gmaestraInfo);
                                     if (ConfGeneralInfo.EstadoDeCuentaCombustible)
