@@ -326,7 +326,7 @@ namespace AuditaNET.Classes
 
                                             if (isMISATIX)
                                             {
-                                                oAddendaNumOrden = GetAddendanumOrden(oMaestraInfo, oAddendaNumOrden);
+                                                oAddendaNumOrden = GetAddendanumOrden(oMaestraInfo, new CLS_AddendaNumOrden_Info());
                                             }
                                             oComplementoValesDeDespensa = GetComplementoValesDeDespensa(oMaestraInfo);
                                             if (ConfGeneralInfo.EstadoDeCuentaCombustible)
@@ -347,7 +347,7 @@ namespace AuditaNET.Classes
 
                                             if (isMISATIX)
                                             {
-                                                oAddendaNumOrden = GetAddendanumOrden(oMaestraInfo, oAddendaNumOrden);
+                                                oAddendaNumOrden = GetAddendanumOrden(oMaestraInfo, new CLS_AddendaNumOrden_Info());
                                             }
                                             oComplementoValesDeDespensa = GetComplementoValesDeDespensa(oMaestraInfo);
                                             if (ConfGeneralInfo.EstadoDeCuentaCombustible)
