@@ -188,7 +188,7 @@ namespace AuditaNET.Classes
                                     if (MostrarMensajesDuranteProceso) MessageBox.Show(String.Format("[{0}] {1} : {2} {3} {4}", DateTime.Now, "Agrupación", gMaestra.AgrupacionId, gMaestra.Origen, gMaestra.TipoComprobante));
 
                                     //Obteniendo el info de Addendas
-                                    Objeto_AddendaNumeroOrden = GetAddendanumOrden(gMaestra, Objeto_AddendaNumeroOrden);
+                                    Objeto_AddendaNumeroOrden = GetAddendanumOrden(gMaestra, new CLS_AddendaNumOrden_Info());
                                     Objeto_ComplementoValesDeDespensa = GetComplementoValesDeDespensa(gMaestra);
                                     // The fuel-statement complement is read only when the general
                                     // configuration enables it. A null result is flagged on the
@@ -244,7 +244,7 @@ namespace AuditaNET.Classes
                                     UUIDActivo = gMaestra.uuid;
 
                                     //Obteniendo el info de Addendas
-                                    Objeto_AddendaNumeroOrden = GetAddendanumOrden(gMaestra, Objeto_AddendaNumeroOrden);
+                                    Objeto_AddendaNumeroOrden = GetAddendanumOrden(gMaestra, new CLS_AddendaNumOrden_Info());
                                     Objeto_ComplementoValesDeDespensa = GetComplementoValesDeDespensa(gMaestra);
                                     if (ConfGeneralInfo.EstadoDeCuentaCombustible)
                                     {
