@@ -410,10 +410,9 @@ namespace AuditaNET.Classes
 
                                         if (isMISATIX)
                                         {
-                                            // The previous addenda object is passed in, so
-                                            // GetAddendanumOrden receives the last file's value as
-                                            // its starting point.
-                                            _addendaNumOrdenInfo = GetAddendanumOrden(_gMaestraInfo, _addendaNumOrdenInfo);
+                                            // A new addenda object is passed in, so a file without
+                                            // numOrden does not leave null for the next file.
+                                            _addendaNumOrdenInfo = GetAddendanumOrden(_gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                         }
 
                                         _valesDeDespensaInfo = GetComplementoValesDeDespensa(_gMaestraInfo);
@@ -442,7 +441,7 @@ namespace AuditaNET.Classes
 
                                         if (isMISATIX)
                                         {
-                                            _addendaNumOrdenInfo = GetAddendanumOrden(_gMaestraInfo, _addendaNumOrdenInfo);
+                                            _addendaNumOrdenInfo = GetAddendanumOrden(_gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                         }
 
                                         _valesDeDespensaInfo = GetComplementoValesDeDespensa(_gMaestraInfo);
