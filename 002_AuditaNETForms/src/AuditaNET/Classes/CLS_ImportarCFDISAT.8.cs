@@ -244,7 +244,7 @@ namespace AuditaNET.Classes
                                         UUIDActivo = gMaestraInfo.uuid;
                                         if (isMisatix)
                                         {
-                                            addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, addendaNumOrdenInfo);
+                                            addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                         }
                                         valesDeDespensaInfo = GetComplementoValesDeDespensa(gMaestraInfo);
                                         // When fuel-statement support is on and the invoice has
@@ -274,7 +274,7 @@ namespace AuditaNET.Classes
                                         UUIDActivo = gMaestraInfo.uuid;
                                         if (isMisatix)
                                         {
-                                            addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, addendaNumOrdenInfo);
+                                            addendaNumOrdenInfo = GetAddendanumOrden(gMaestraInfo, new CLS_AddendaNumOrden_Info());
                                         }
                                         valesDeDespensaInfo = GetComplementoValesDeDespensa(gMaestraInfo);
                                         if (ConfGeneralInfo.EstadoDeCuentaCombustible)
