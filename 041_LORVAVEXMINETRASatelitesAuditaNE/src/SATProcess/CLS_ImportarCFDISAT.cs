@@ -166,7 +166,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                     MessageBox.Show(string.Format("[{0}] {1} : {2} {3} {4}", DateTime.Now, "Agrupación", mst.AgrupacionId, mst.Origen, mst.TipoComprobante));
                                 }
 
-                                AddendaNumOrdenInfo = GetAddendanumOrden(mst, AddendaNumOrdenInfo);
+                                AddendaNumOrdenInfo = GetAddendanumOrden(mst, new CLS_AddendaNumOrden_Info());
                                 GetComplementoValesDeDespensa(mst);
                                 // The flag is set on impCFDsSatDAL only when fuel statements are
                                 // enabled and the complement is missing. No Save2 call below goes
@@ -204,7 +204,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
 
 
-                                AddendaNumOrdenInfo = GetAddendanumOrden(mst, AddendaNumOrdenInfo);
+                                AddendaNumOrdenInfo = GetAddendanumOrden(mst, new CLS_AddendaNumOrden_Info());
                                 GetComplementoValesDeDespensa(mst);
                                 if (ConfGeneralInfo.EstadoDeCuentaCombustible == true &&  GetEstadoDeCuentaCombustible(mst) == null)
                                 {
