@@ -567,8 +567,8 @@ namespace AuditaNET.Classes
                                 {
                                     if (msgError != "El comprobante ya existe")
                                     {
-                                        // The error-folder path is appended for the log, but the
-                                        // grid below receives ErrorMssg rather than msgError.
+                                        // The error-folder path is appended for the log and the
+                                        // grid below.
                                         msgError = $"{msgError} [{path}]";
                                     }
                                 }
@@ -576,7 +576,7 @@ namespace AuditaNET.Classes
                                 {
                                     // The last argument marks a duplicate as a success in the grid
                                     // while it keeps its message.
-                                    SetResultToImported(UUIDActivo, ErrorMssg, msgError == "El comprobante ya existe");
+                                    SetResultToImported(UUIDActivo, msgError, msgError == "El comprobante ya existe");
                                 }
                             }
                             else
