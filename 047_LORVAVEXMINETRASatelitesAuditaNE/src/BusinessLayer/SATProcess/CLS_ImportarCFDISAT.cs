@@ -512,7 +512,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 								{
 									// The last argument is true only for the duplicate message, so
 									// duplicates are flagged differently from other errors.
-									SetResultToImported(UUIDActivo, ErrorMssg, MessageError == "El comprobante ya existe");
+									SetResultToImported(UUIDActivo, MessageError, MessageError == "El comprobante ya existe");
 								}
 							}
 							else
