@@ -1270,7 +1270,7 @@ namespace AuditaNET.Classes
                                     // before parsing. Example: "$1,234.50" becomes 1234.50.
                                     NewRow[ColumnNames.Metadata.Total] = Convert.ToDecimal(TableEstrats[16].InnerText.Replace("$", "").Replace(",", ""));
                                 }
-                                catch { NewRow[ColumnNames.Metadata.Total] = TableEstrats[16].InnerText; }
+                                catch { NewRow[ColumnNames.Metadata.Total] = DBNull.Value; }
 
                                 dtMetadata.Rows.Add(NewRow);
                             }
@@ -1299,7 +1299,7 @@ namespace AuditaNET.Classes
                                     {
                                         NewRow[ColumnNames.Metadata.Total] = Convert.ToDecimal(TableEstrats[16].InnerText.Replace("$", "").Replace(",", ""));
                                     }
-                                    catch { NewRow[ColumnNames.Metadata.Total] = TableEstrats[16].InnerText; }
+                                    catch { NewRow[ColumnNames.Metadata.Total] = DBNull.Value; }
 
                                     dtMetadata.Rows.Add(NewRow);
                                 }
