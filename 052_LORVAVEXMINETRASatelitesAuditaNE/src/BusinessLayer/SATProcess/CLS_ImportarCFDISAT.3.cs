@@ -164,6 +164,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         ContFilesProcessed++;
                         string error = string.Empty;
                         bool FileExists = true;
+                        gMaestraInfo = null;
 
                         try
                         {
@@ -600,9 +601,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                             gBitacoraInfo.FileName = $"{ UUIDActivo}.xml";
                             gBitacoraInfo.FullFileName = rutaCompleta;
                             gBitacoraInfo.FechaImportacion = DateTime.Now;
-                            // gMaestraInfo keeps the previous file's data when this file failed
-                            // before it was recreated, so the XML and origin logged here may come
-                            // from that earlier file.
+                            // gMaestraInfo is reset for each file, so a file that failed before
+                            // it was recreated is logged with no XML and an unknown origin.
                             if (gMaestraInfo != null)
                             {
                                 gBitacoraInfo.XML = (string.IsNullOrEmpty(gMaestraInfo.XML)) ?
