@@ -168,6 +168,7 @@ namespace AuditaNET.Classes
                         // error-folder move and marks the file with the raw message instead.
                         bool isCandeteErrores = true;
                         int idgMaestra = 0;
+                        gMaestraInfo = null;
                         
                         try
                         {
