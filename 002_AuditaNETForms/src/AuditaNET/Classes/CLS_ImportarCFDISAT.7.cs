@@ -329,6 +329,7 @@ namespace AuditaNET.Classes
                         var messageError = string.Empty;
                         // Only the missing-file branch clears this flag.
                         bool checkFileIfStillExist = true;
+                        _gMaestraInfo = null;
 
                         try
                         {
