@@ -109,6 +109,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                     // When this is false, the finally block neither moves nor deletes the file,
                     // but the bitácora entry is still saved.
                     bool RemoverArchivo = true;
+                    mst = null;
                     try
                     {
                         #region Read Xml
