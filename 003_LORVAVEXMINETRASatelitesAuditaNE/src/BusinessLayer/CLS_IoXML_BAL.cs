@@ -445,8 +445,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                 #endregion
 
                                 #region "RECEPTOR"
-                                // Same rule as for the issuer: the receiver is attached only
-                                // through a Domicilio that has at least one attribute.
+                                // The receiver is attached even without a Domicilio; its address
+                                // fields are filled below when a Domicilio is present.
                                 foreach (XmlNode Receptor in e.GetElementsByTagName("cce11:Receptor"))
                                 {
                                     CLS_ReceptorSATInfo receptorInfoSAT = new CLS_ReceptorSATInfo();
@@ -464,6 +464,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                                 break;
                                         }
                                     }
+                                    ComercioExterior.Receptor = receptorInfoSAT;
 
                                     foreach (XmlNode Domicilio in Receptor.ChildNodes)
                                     {
@@ -506,8 +507,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                                     break;
                                             }
 
-                                            // When several receivers exist, the last one with
-                                            // address attributes wins.
+                                            // When several receivers exist, the last one wins.
                                             if (receptorInfoSAT != null)
                                             {
                                                 ComercioExterior.Receptor = receptorInfoSAT;
@@ -1224,8 +1224,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         foreach (XmlElement e in comprobante.Complemento.Any)
                         {
                             // Same foreign-trade parsing as in GetXMLInfo, including the rule that
-                            // issuer, receiver and recipient are attached only through address
-                            // attributes.
+                            // issuer and recipient are attached only through address attributes.
                             if (e.Name == "cce11:ComercioExterior")
                             {
                                 ComercioExteriorMercancia = new List<CLS_MercanciaSATInfo>();
@@ -1379,6 +1378,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                                                 break;
                                         }
                                     }
+                                    ComercioExterior.Receptor = receptorInfoSAT;
 
                                     foreach (XmlNode Domicilio in Receptor.ChildNodes)
                                     {
