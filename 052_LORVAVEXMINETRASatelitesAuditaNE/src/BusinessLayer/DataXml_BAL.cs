@@ -99,14 +99,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         // or the table has no rows.
                         if (Impuesto != null && Impuesto.Rows.Count > 0)
                         {
-                            // Only the first tax row found for this invoice Id is used. Each of
-                            // the three tax columns gets that row's amount only when its IMPUESTO
-                            // matches the column, so an invoice with several taxes fills just one
-                            // column here.
-                            DataRow rowImpuestos = Impuesto.Select(string.Format("ID={0}", Idfactura)).FirstOrDefault();
-                            dataRow["IEPS"] = rowImpuestos != null ? Convert.ToDouble(rowImpuestos["IMPORTE"] != DBNull.Value && rowImpuestos["IMPUESTO"].ToString().ToUpper() == "IEPS" ? rowImpuestos["IMPORTE"] : 0) : 0;
-                            dataRow["IVA"] = rowImpuestos != null ? Convert.ToDouble(rowImpuestos["IMPORTE"] != DBNull.Value && rowImpuestos["IMPUESTO"].ToString().ToUpper() == "IVA" ? rowImpuestos["IMPORTE"] : 0) : 0;
-                            dataRow["ISH"] = rowImpuestos != null ? Convert.ToDouble(rowImpuestos["IMPORTE"] != DBNull.Value && rowImpuestos["IMPUESTO"].ToString().ToUpper() == "ISH" ? rowImpuestos["IMPORTE"] : 0) : 0;
+                            // Every tax row found for this invoice Id is used. Each of the three
+                            // tax columns gets the sum of the amounts whose IMPUESTO matches the
+                            // column, so an invoice with several taxes fills each of them.
+                            DataRow[] rowsImpuestos = Impuesto.Select(string.Format("ID={0}", Idfactura));
+                            dataRow["IEPS"] = rowsImpuestos.Where(r => r["IMPORTE"] != DBNull.Value && r["IMPUESTO"].ToString().ToUpper() == "IEPS").Sum(r => Convert.ToDouble(r["IMPORTE"]));
+                            dataRow["IVA"] = rowsImpuestos.Where(r => r["IMPORTE"] != DBNull.Value && r["IMPUESTO"].ToString().ToUpper() == "IVA").Sum(r => Convert.ToDouble(r["IMPORTE"]));
+                            dataRow["ISH"] = rowsImpuestos.Where(r => r["IMPORTE"] != DBNull.Value && r["IMPUESTO"].ToString().ToUpper() == "ISH").Sum(r => Convert.ToDouble(r["IMPORTE"]));
 
                         }
 
@@ -172,8 +171,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
         /// <summary>
         /// Writes the buffered rows to the workbook. A first call creates the file with a header
-        /// and the data. Later calls append to the sheet named NameSheet, or start a new sheet once
-        /// LastRow reaches 1000000, which stays under Excel's limit of 1048576 rows per sheet.
+        /// and the data. Later calls append to the sheet named NameSheet, or start a new sheet when
+        /// the rows would take LastRow past 1000000, which stays under Excel's limit of 1048576 rows per sheet.
         /// </summary>
         private void Process(bool firstTime, string FileNameExcel)
         {
@@ -229,15 +228,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         
                         #endregion
                         
+                        // Next free row after the header and the data rows.
+                        LastRow = (uint)ResultsData.Rows.Count + 2;
                         worksheetPart.Worksheet.Save();
                         spreadsheetDocument.Dispose();
                     }
                 }
                 else
                 {
-                    // LastRow is set only on the append path, so a new sheet is started only after
-                    // an append has pushed it past the limit.
-                    if (LastRow >= 1000000)
+                    // LastRow is the next free row of the current sheet, so a new sheet is started
+                    // when this chunk would push it past the limit.
+                    if (LastRow + (uint)ResultsData.Rows.Count > 1000000)
                     {
                   
                         using (SpreadsheetDocument spreadsheetDocument = SpreadsheetDocument.Open(FileNameExcel, true))
@@ -297,8 +298,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                             spreadsheetDocument.Dispose();
                         }
 
-                        // Resetting LastRow makes the next call append to the sheet just created.
-                        LastRow = 0;
+                        // LastRow points past the rows just written; the next call appends to the sheet just created.
+                        LastRow = (uint)ResultsData.Rows.Count + 2;
                     }
                     else
                     {
@@ -405,7 +406,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
 
         /// <summary>
         /// Builds one cell according to the column's CLR type. A null Double, Decimal or Int32
-        /// value is written as 0. Boolean has no null check. All other types are written as text.
+        /// value is written as 0. A null Boolean value is written as false. All other types are written as text.
         /// </summary>
         private Cell TypeCell(DataRow row,DataColumn Col)
         {
@@ -443,7 +444,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         cell = new Cell()
                         {
                             DataType = CellValues.Boolean,
-                            CellValue = new CellValue(Convert.ToBoolean(row[Col])),
+                            CellValue = new CellValue(row[Col] != DBNull.Value && Convert.ToBoolean(row[Col])),
                             StyleIndex = 1
                         };
                         break;
