@@ -86,13 +86,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         Int32 id = Convert.ToInt32(XmlData["Id"]);
                         if (Impuesto != null && Impuesto.Rows.Count > 0)
                         {
-                            // Only the first tax row for this Id is used. Its IMPUESTO value picks
-                            // which one of the IEPS, IVA or ISH columns gets the amount, and the
-                            // other two are set to 0.
-                            DataRow dr = Impuesto.Select(string.Format("ID={0}", id)).FirstOrDefault();
-                            XmlData["IEPS"] = dr != null ? Convert.ToDouble((dr["IMPORTE"] != DBNull.Value && dr["IMPUESTO"].ToString().ToUpper() == "IEPS") ? dr["IMPORTE"] : 0) : 0;
-                            XmlData["IVA"] = dr != null ? Convert.ToDouble((dr["IMPORTE"] != DBNull.Value && dr["IMPUESTO"].ToString().ToUpper() == "IVA") ? dr["IMPORTE"] : 0) : 0;
-                            XmlData["ISH"] = dr != null ? Convert.ToDouble((dr["IMPORTE"] != DBNull.Value && dr["IMPUESTO"].ToString().ToUpper() == "ISH") ? dr["IMPORTE"] : 0) : 0;
+                            // Every tax row for this Id is used. Each of the IEPS, IVA and ISH
+                            // columns gets the sum of the amounts whose IMPUESTO matches it.
+                            DataRow[] drs = Impuesto.Select(string.Format("ID={0}", id));
+                            XmlData["IEPS"] = drs.Where(dr => dr["IMPORTE"] != DBNull.Value && dr["IMPUESTO"].ToString().ToUpper() == "IEPS").Sum(dr => Convert.ToDouble(dr["IMPORTE"]));
+                            XmlData["IVA"] = drs.Where(dr => dr["IMPORTE"] != DBNull.Value && dr["IMPUESTO"].ToString().ToUpper() == "IVA").Sum(dr => Convert.ToDouble(dr["IMPORTE"]));
+                            XmlData["ISH"] = drs.Where(dr => dr["IMPORTE"] != DBNull.Value && dr["IMPUESTO"].ToString().ToUpper() == "ISH").Sum(dr => Convert.ToDouble(dr["IMPORTE"]));
                         }
 
                         ResultsData.Rows.Add(XmlData);
@@ -366,7 +365,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 Cell newCell;
 
                 // The cell type follows the column's CLR type. Double, Decimal and Int32 null
-                // values become 0, Boolean uses Convert.ToBoolean, and all other types are written
+                // values become 0, a null Boolean becomes false, and all other types are written
                 // as text from ToString.
                 switch (Type.GetTypeCode(Col.DataType))
                 {
@@ -398,7 +397,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                         newCell = new Cell()
                         {
                             DataType = CellValues.Boolean,
-                            CellValue = new CellValue(Convert.ToBoolean(row[Col])),
+                            CellValue = new CellValue(row[Col] != DBNull.Value && Convert.ToBoolean(row[Col])),
                             StyleIndex = 1
                         };
                         break;
