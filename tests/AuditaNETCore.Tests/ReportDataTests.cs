@@ -180,6 +180,36 @@ namespace AuditaNETCore.Tests
         }
 
         [Fact]
+        public void VoucherExport_FillsEachTaxColumnOfAnInvoiceWithSeveralTaxes()
+        {
+            SqlHelper.ExecuteNonQuery("CREATE TABLE ExportVariosImpuestos (Id INT, Subtotal FLOAT, Descuento FLOAT, ImporteBase FLOAT, [Total Impuestos Trasladados] FLOAT, "
+                + "[Total Impuestos Retenidos] FLOAT, [Estatus Sat] NVARCHAR(20), Cancelada BIT, [Versión] NVARCHAR(5), [Método De Pago] NVARCHAR(5), [Forma de Pago] NVARCHAR(5), "
+                + "[Condiciones de Pago] NVARCHAR(20), IEPS FLOAT, IVA FLOAT, ISH FLOAT, XMLSAT NVARCHAR(MAX), FechaIniSAT NVARCHAR(20), FechaUltSAT NVARCHAR(20))", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO ExportVariosImpuestos (Id, Subtotal, Descuento, Cancelada, [Versión], XMLSAT) "
+                + "VALUES (1, 100, 0, 0, '4.0', '<cfdi:Comprobante Version=\"4.0\" FormaPago=\"01\" MetodoPago=\"PUE\" />')", cs);
+            var taxes = new DataTable();
+            taxes.Columns.Add("ID", typeof(int));
+            taxes.Columns.Add("IMPORTE", typeof(double));
+            taxes.Columns.Add("IMPUESTO", typeof(string));
+            taxes.Columns.Add("IMP", typeof(string));
+            taxes.Rows.Add(1, 8.0, "IEPS", "IEPS 8%");
+            taxes.Rows.Add(1, 16.0, "IVA", "IVA 16%");
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xlsx");
+
+            // one invoice with IEPS 8 and IVA 16: both tax columns carry their amount
+            new DataXml_BAL().GetData(cs, "SELECT * FROM ExportVariosImpuestos", true, taxes, file);
+
+            using (var book = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(file, false))
+            {
+                var rows = book.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<DocumentFormat.OpenXml.Spreadsheet.Row>()
+                    .Select(r => r.Elements<DocumentFormat.OpenXml.Spreadsheet.Cell>().Select(c => c.CellValue.Text).ToList()).ToList();
+                Assert.Equal(8.0, double.Parse(rows[1][rows[0].IndexOf("IEPS 8%")], System.Globalization.CultureInfo.InvariantCulture));
+                Assert.Equal(16.0, double.Parse(rows[1][rows[0].IndexOf("IVA 16%")], System.Globalization.CultureInfo.InvariantCulture));
+            }
+            File.Delete(file);
+        }
+
+        [Fact]
         public void MonthlyReconciliation_CountsEachSourceByMonthAndDirection()
         {
             MasterTable();
