@@ -227,6 +227,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
             int attemp = 1;
             int attempLimit = 3;
             bool _eof = true;
+            bool validateToSchema = false;
 
             // Each file gets up to three attempts, and only out-of-memory failures lead to a
             // retry. Any other error ends the loop after the finally block has filed the result.
@@ -259,7 +260,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     // Reordering is switched on only by a file named validate_schema in the
                     // application folder. It rewrites the XML on disk before the typed loaders
                     // read it from the file.
-                    bool validateToSchema = File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "validate_schema"));
+                    validateToSchema = File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "validate_schema"));
 
                     if (validateToSchema)
                         RepairXmlSchema(xmlPath, schemaVersion);
@@ -290,8 +291,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                     attemp++;
                     // A direct out-of-memory error retries until attemp reaches the limit. With
                     // the limit at 3, the second failure marks the end and the file is logged with
-                    // an empty message.
+                    // the error message.
                     _eof = (attemp == attempLimit);
+                    if (_eof)
+                        strException = e.Message;
                 }
                 catch (Exception ex)
                 {
@@ -312,6 +315,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.Imp
                 }
                 finally
                 {
+                    if (validateToSchema)
+                    {
+                        RestoreXmlSchema(xmlPath, XmlContent);
+                        validateToSchema = false;
+                    }
+
                     // Files are moved and the log is written only on the final attempt.
                     // Intermediate retries leave the file where it is.
                     if (_eof)
