@@ -939,12 +939,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 info.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.DASHBOARD;
                 info.Enabled = true;
 
-                string relativePath = GetResourceIcon_Path(iconName, info.IconPath);
+                string prevIconPath = info.IconPath;
+                string relativePath = GetResourceIcon_Path(iconName, prevIconPath);
                 info.IconPath = relativePath;
 
                 result = buttonBal.Save(info);
 
-                if (relativePath != info.IconPath)
+                if (relativePath != prevIconPath)
                 {
                     buttonBal.UploadIconImageFile(result, relativePath, gUsuario.Iniciales);
                 }
