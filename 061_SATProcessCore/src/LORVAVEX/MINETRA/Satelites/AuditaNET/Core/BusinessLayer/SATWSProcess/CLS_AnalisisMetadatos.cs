@@ -30,8 +30,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
     /// <summary>
     /// Runs one bulk metadata request to the tax authority's web service for the company and date
     /// range in the properties, downloads the package, counts invoices per day and reports progress
-    /// through a monitoring client. Rows read from files pile up in TablaTemporal across calls on
-    /// the same instance, because the table is never cleared.
+    /// through a monitoring client. Rows read by FileToTable and FileToTable2 pile up in
+    /// TablaTemporal across calls on the same instance; SaveAnalysis empties it first.
     /// </summary>
     public class CLS_AnalisisMetadatos
     {
@@ -863,7 +863,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
         }
 
         /// <summary>
-        /// Unzips the package next to itself, loads every .txt file into TablaTemporal and saves
+        /// Unzips the package next to itself, loads its .txt files into TablaTemporal and saves
         /// one count per day of InitialDate..FinalDate.
         /// </summary>
         private void SaveAnalysis(string pathZip, string filename)
@@ -880,16 +880,20 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 }
                 Log("Extrayendo archivo...");
 
+                List<string> fileList = new List<string>();
                 using (ZipFile zip = ZipFile.Read(pathZip))
                 {
-                    // Files from an earlier extraction into the same folder are overwritten. Any
-                    // other .txt files already there are read as well.
+                    // Files from an earlier extraction into the same folder are overwritten. Only
+                    // the .txt files of this zip are read.
                     zip.ExtractAll(filenameSinZip, ExtractExistingFileAction.OverwriteSilently);
+                    foreach (ZipEntry entry in zip)
+                        if (!entry.IsDirectory && entry.FileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
+                            fileList.Add(Path.Combine(filenameSinZip, entry.FileName));
                     zip.Dispose();
                 }
 
                 Log("Leyendo contenido de los archivos...");
-                string[] fileList = Directory.GetFiles(filenameSinZip, "*.txt");
+                TablaTemporal.Clear();
                 
                 foreach (string path in fileList)
                 {
