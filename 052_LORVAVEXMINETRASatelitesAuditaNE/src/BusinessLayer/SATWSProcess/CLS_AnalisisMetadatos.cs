@@ -457,14 +457,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 if (!Directory.Exists(folderExtraction))
                     Directory.CreateDirectory(folderExtraction);
 
+                List<string> lExtractedFiles = new List<string>();
                 using (ZipFile lZip = ZipFile.Read(pathZip))
                 {
                     lZip.ExtractAll(folderExtraction, ExtractExistingFileAction.OverwriteSilently);
+                    foreach (ZipEntry lEntry in lZip)
+                        if (!lEntry.IsDirectory && lEntry.FileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
+                            lExtractedFiles.Add(Path.Combine(folderExtraction, lEntry.FileName));
                 }
 
-                // Every .txt file in that folder is read, including any left there by earlier
-                // downloads. Their rows are added to the same table.
-                foreach (var file in Directory.GetFiles(folderExtraction, "*.txt"))
+                // Only the .txt files of this zip are read. Their rows are added to the same table.
+                foreach (var file in lExtractedFiles)
                     FileToTable(file);
             }
             catch (Exception ex)
