@@ -126,7 +126,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     }
                     if (ds.Tables["Pago"].Columns.Contains("NumOperacion"))
                     {
-                        Pago.NumOperacion = pago["NumOperacion"].ToString();
+                        pg.NumOperacion = pago["NumOperacion"].ToString();
                     }
                     if (ds.Tables["Pago"].Columns.Contains("RfcEmisorCtaOrd"))
                     {
