@@ -105,7 +105,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SelectSave.AppendLine("else");
             //guardar nueva maestra
             SelectSave.AppendLine("begin");
-            SelectSave.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", BookName));
+            SelectSave.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", BookName));
             SelectSave.AppendLine("INSERT INTO gMaestraSat ( ");
             SelectSave.Append(SaldosFields.FechaTimbrado + "," + SaldosFields.Folio + "," + SaldosFields.Origen + "," + SaldosFields.IdPDF + "," + SaldosFields.RazonSocialEmisor + ",");
             SelectSave.Append(SaldosFields.RazonSocialReceptor + "," + SaldosFields.RFCEmisor + "," + SaldosFields.RFCReceptor + "," + SaldosFields.Serie + "," + SaldosFields.Subtotal + ",");
