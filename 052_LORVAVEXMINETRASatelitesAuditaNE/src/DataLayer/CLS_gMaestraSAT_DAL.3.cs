@@ -123,7 +123,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.AppendLine("end");
             SQLString.AppendLine("else");
             SQLString.AppendLine("begin");
-            SQLString.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", BookName));
+            SQLString.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", BookName));
             SQLString.AppendLine("INSERT INTO gMaestraSat ( ");
             SQLString.Append(o.FechaTimbrado + "," + o.Folio + "," + o.Origen + "," + o.IdPDF + "," + o.RazonSocialEmisor + ",");
             SQLString.Append(o.RazonSocialReceptor + "," + o.RFCEmisor + "," + o.RFCReceptor + "," + o.Serie + "," + o.Subtotal + ",");
