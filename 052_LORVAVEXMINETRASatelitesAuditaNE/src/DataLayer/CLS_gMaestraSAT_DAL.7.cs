@@ -70,7 +70,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.AppendLine("end");
                     sb.AppendLine("else");
                     sb.AppendLine("begin");
-                    sb.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", BookName));
+                    sb.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", BookName));
                     sb.AppendLine(string.Format("INSERT INTO gMaestraSat ( "));
                     sb.Append(sql.FechaTimbrado + "," + sql.RazonSocialEmisor + ",");
                     sb.Append(sql.RazonSocialReceptor + "," + sql.RFCEmisor + "," + sql.RFCReceptor + ",");
@@ -167,7 +167,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.AppendLine("end");
                     sb.AppendLine("else");
                     sb.AppendLine("begin");
-                    sb.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", BookName));
+                    sb.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", BookName));
                     sb.AppendLine(string.Format("INSERT INTO gMaestraSat ( "));
                     sb.Append(sql.FechaTimbrado + "," + sql.RazonSocialEmisor + ",");
                     sb.Append(sql.RazonSocialReceptor + "," + sql.RFCEmisor + "," + sql.RFCReceptor + ",");
