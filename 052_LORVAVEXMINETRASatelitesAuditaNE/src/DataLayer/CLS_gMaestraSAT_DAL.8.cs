@@ -111,7 +111,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
                     sb.AppendLine("else");
                     sb.AppendLine("begin");
-                    sb.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", BookName));
+                    sb.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", BookName));
                     sb.AppendLine("INSERT INTO gMaestraSat ( ");
                     sb.Append(FieldNames.FechaTimbrado + "," + FieldNames.Folio + "," + FieldNames.Origen + "," + FieldNames.IdPDF + "," + FieldNames.RazonSocialEmisor + ",");
                     sb.Append(FieldNames.RazonSocialReceptor + "," + FieldNames.RFCEmisor + "," + FieldNames.RFCReceptor + "," + FieldNames.Serie + "," + FieldNames.Subtotal + ",");
