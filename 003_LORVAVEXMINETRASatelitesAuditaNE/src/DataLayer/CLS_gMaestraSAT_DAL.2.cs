@@ -133,7 +133,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             // the insert moves the counter on, so the read, the insert and the increment must stay
             // in this order and inside the transaction. For example, FOL_ACT 500 gives this row
             // num_doc 500 and leaves the counter at 501.
-            sql.AppendLine($"select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{BookName}' and estatus = 'A'");
+            sql.AppendLine($"select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{BookName}' and estatus = 'A'");
             sql.AppendLine("INSERT INTO gMaestraSat ( ");
             sql.Append($"{FN.FechaTimbrado},{FN.Folio},{FN.Origen},{FN.IdPDF},{FN.RazonSocialEmisor},");
             sql.Append($"{FN.RazonSocialReceptor},{FN.RFCEmisor},{FN.RFCReceptor},{FN.Serie},{FN.Subtotal},");
