@@ -136,7 +136,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.AppendLine("else");
             SQLString.AppendLine("begin");
 
-            SQLString.AppendLine(String.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", BookName));
+            SQLString.AppendLine(String.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", BookName));
             SQLString.AppendLine("INSERT INTO gMaestraSat ( ");
             SQLString.Append(fMaestraSAT.FechaTimbrado + "," + fMaestraSAT.Folio + "," + fMaestraSAT.Origen + "," + fMaestraSAT.IdPDF + "," + fMaestraSAT.RazonSocialEmisor + ",");
             SQLString.Append(fMaestraSAT.RazonSocialReceptor + "," + fMaestraSAT.RFCEmisor + "," + fMaestraSAT.RFCReceptor + "," + fMaestraSAT.Serie + "," + fMaestraSAT.Subtotal + ",");
