@@ -80,7 +80,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sbSql.AppendLine("else");
                     sbSql.AppendLine("begin");
 
-                    sbSql.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", this.BookName));
+                    sbSql.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", this.BookName));
 
                     //Insertar la cabecera
                     sbSql.AppendLine("INSERT INTO gMaestraSat ( ");
