@@ -128,7 +128,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     str.AppendLine("end");
                     str.AppendLine("else");
                     str.AppendLine("begin");
-                    str.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq where des_bloq = '{0}' and estatus = 'A'", BookName));
+                    str.AppendLine(string.Format("select @BookId = cve_bloq, @IdMaestra = FOL_ACT from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A'", BookName));
                     str.AppendLine("INSERT INTO gMaestraSat ( ");
                     str.Append(MaestraSATFieldNames.FechaTimbrado + "," + MaestraSATFieldNames.Folio + "," + MaestraSATFieldNames.Origen + "," + MaestraSATFieldNames.IdPDF + "," + MaestraSATFieldNames.RazonSocialEmisor + ",");
                     str.Append(MaestraSATFieldNames.RazonSocialReceptor + "," + MaestraSATFieldNames.RFCEmisor + "," + MaestraSATFieldNames.RFCReceptor + "," + MaestraSATFieldNames.Serie + "," + MaestraSATFieldNames.Subtotal + ",");
