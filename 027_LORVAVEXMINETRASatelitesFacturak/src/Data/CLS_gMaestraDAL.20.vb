@@ -97,7 +97,7 @@ Partial Public Class CLS_gMaestraDAL
 
                         _bExiste = _ds.Tables("Pago").Columns.Contains("NumOperacion")
                         If CBool(_bExiste.ToString) Then
-                            _espago20.NumOperacion = _drPago.Item("NumOperacion").ToString
+                            _Pago.NumOperacion = _drPago.Item("NumOperacion").ToString
                         End If
 
                         _bExiste = _ds.Tables("Pago").Columns.Contains("RfcEmisorCtaOrd")
