@@ -327,6 +327,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             // reports but can still be found by its negative key. The trailing SELECT @@RowCount
             // is part of the batch, but the value returned is whatever ExecuteNonQuery reports,
             // converted to int.
+            if (String.IsNullOrEmpty(HeaderTableName))
+                return 0;
             return Convert.ToInt32(SqlHelper.ExecuteNonQuery($"UPDATE {HeaderTableName} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {Id}; SELECT @@RowCount ", ConnectionString));
         }
 
@@ -1470,8 +1472,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 StringBuilder sql = new StringBuilder();
 
                 // Expects @TIPO, @ORIGEN, @FHA_INIT, @FHA_END and @MODULO, the names bound by
-                // GetResumenAuditaNET. Errors are caught and only PRINTed, so a failure returns no
-                // result set instead of raising to the caller.
+                // GetResumenAuditaNET. Errors are caught, PRINTed and then raised again to the
+                // caller.
                 sql.AppendLine("BEGIN TRY");
                 sql.AppendLine("    CREATE TABLE #TMP(MODULOSATELITE NVARCHAR(50), ID numeric (9, 0), ORIGEN NVARCHAR(50),TIPO NVARCHAR(50), RS NVARCHAR(MAX), RFC NVARCHAR(50),");
                 sql.AppendLine("    UUID NVARCHAR(50), MES NVARCHAR(50), ANIO INT,	FECHAFACTURACION DATETIME,FECHATIMBRADO DATETIME,SERIE NVARCHAR(50), MESFACTSORT NVARCHAR(50), CANCELADO BIT, ESTATUSCFDI NVARCHAR(50), TIPOCAMBIO FLOAT, IVA FLOAT, SUBTOTAL FLOAT,");
@@ -1509,6 +1511,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sql.AppendLine("END TRY  ");
                 sql.AppendLine("BEGIN CATCH");
                 sql.AppendLine("PRINT('(' + CAST(ERROR_NUMBER() AS NVARCHAR) + ') ' + ERROR_MESSAGE())");
+                sql.AppendLine("DECLARE @ERRMSG NVARCHAR(4000)");
+                sql.AppendLine("SET @ERRMSG = '(' + CAST(ERROR_NUMBER() AS NVARCHAR) + ') ' + ERROR_MESSAGE()");
+                sql.AppendLine("RAISERROR(@ERRMSG, 16, 1)");
                 sql.AppendLine("END CATCH");
 
                 return sql.ToString();
