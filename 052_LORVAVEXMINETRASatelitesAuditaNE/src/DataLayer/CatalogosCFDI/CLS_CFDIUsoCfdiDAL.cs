@@ -40,16 +40,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
                 string HeaderTableName = maestra.GetHeaderTableName(BookName);
                 string DetailTableName = maestra.GetDetailTableName(BookName);
 
-                if (!string.IsNullOrEmpty(HeaderTableName))
-                {
-                    SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + HeaderTableName, ConnectionString);
-                }
-
-                if (!string.IsNullOrEmpty(DetailTableName))
-                {
-                    SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + DetailTableName, ConnectionString);
-                }
-
                 int BookId = new CLS_Book().GetBook(BookName).Id;
                 CLS_BookDataset ds = new CLS_BookDataset(BookId, "NUM_DOC > 0", "", true);
 
@@ -106,6 +96,16 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
 
                         if (!string.IsNullOrEmpty(inconsistent))
                             throw new Exception(string.Format("Hemos detectado estos problemas al importar el UsoCFDI: {0}Error en formato: 111, 222, ...{0}{1}", Environment.NewLine, inconsistent));
+
+                        if (!string.IsNullOrEmpty(HeaderTableName))
+                        {
+                            SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + HeaderTableName, ConnectionString);
+                        }
+
+                        if (!string.IsNullOrEmpty(DetailTableName))
+                        {
+                            SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + DetailTableName, ConnectionString);
+                        }
 
                         ds.Update();
                     }
