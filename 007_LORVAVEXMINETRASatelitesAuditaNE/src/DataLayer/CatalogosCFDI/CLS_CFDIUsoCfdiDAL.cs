@@ -49,11 +49,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
                 string headerTableName = objMaestra.GetHeaderTableName(BookName);
                 string detailTableName = objMaestra.GetDetailTableName(BookName);
 
-                if (!string.IsNullOrEmpty(headerTableName))
-                    SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + headerTableName, ConnectionString);
-                if (!string.IsNullOrEmpty(detailTableName))
-                    SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + detailTableName, ConnectionString);
-
                 CLS_Book objBook = new CLS_Book();
                 CLS_BookInfo bookInfo = objBook.GetBook(BookName);
                 CLS_BookDataset eBookDataset = new CLS_BookDataset(bookInfo.Id, "NUM_DOC > 0", "", true);
@@ -115,6 +110,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
                         }
                         if (!string.IsNullOrEmpty(dataError))
                             throw new Exception(string.Format("Hemos detectado estos problemas al importar el UsoCFDI: {0}Error en formato: 111, 222, ...{0}{1}", Environment.NewLine, dataError));
+
+                        if (!string.IsNullOrEmpty(headerTableName))
+                            SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + headerTableName, ConnectionString);
+                        if (!string.IsNullOrEmpty(detailTableName))
+                            SqlHelper.ExecuteNonQuery("TRUNCATE TABLE " + detailTableName, ConnectionString);
 
                         eBookDataset.Update();
                     }
