@@ -36,7 +36,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         {
             // When no system connection string is configured, the instance keeps a null
             // ConnectionString and an empty HeaderTableName. Get, Insert and Update then return
-            // null or 0 without touching the database. Delete does not check this.
+            // null or 0 without touching the database, and Delete returns 0.
             if (!string.IsNullOrEmpty(CONFIG.SystemConnectionString))
             {
                 ConnectionString = CONFIG.SystemConnectionString;
@@ -384,6 +384,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             // filters on NUM_DOC>0, so the row drops out of all reports while staying in the
             // table. Running it again on the negated Id matches nothing, because the WHERE looks
             // for the positive value.
+            if (string.IsNullOrEmpty(HeaderTableName))
+                return 0;
             string Command = string.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1}; SELECT @@RowCount ", HeaderTableName, Id);
 
             return Convert.ToInt32(SqlHelper.ExecuteNonQuery(Command, ConnectionString));
@@ -1525,8 +1527,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             {
                 StringBuilder query = new StringBuilder();
 
-                // Errors inside the batch are caught and printed, not raised. A failure then
-                // returns no result set, and the caller receives no exception.
+                // Errors inside the batch are caught, printed and raised again to the caller.
                 query.AppendLine("BEGIN TRY");
                 // The columns must match the shape of usp_RPT_RPT_VISOR_SAT_COMMON_2's result, in
                 // order.
@@ -1565,6 +1566,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 query.AppendLine("END TRY  ");
                 query.AppendLine("BEGIN CATCH");
                 query.AppendLine("PRINT('(' + CAST(ERROR_NUMBER() AS NVARCHAR) + ') ' + ERROR_MESSAGE())");
+                query.AppendLine("DECLARE @ERRMSG NVARCHAR(4000)");
+                query.AppendLine("SET @ERRMSG = '(' + CAST(ERROR_NUMBER() AS NVARCHAR) + ') ' + ERROR_MESSAGE()");
+                query.AppendLine("RAISERROR(@ERRMSG, 16, 1)");
                 query.AppendLine("END CATCH");
 
                 return query.ToString();
