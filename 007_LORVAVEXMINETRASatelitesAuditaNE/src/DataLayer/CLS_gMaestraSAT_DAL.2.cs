@@ -170,7 +170,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA service = new CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() { ConnectionString = this.ConnectionString };
                 HeaderTableName = service.GetHeaderTableName(this.BookName);
 
-                if (!String.IsNullOrWhiteSpace(this.BookName))
+                if (!String.IsNullOrWhiteSpace(HeaderTableName))
                 {
                     StringBuilder sb = new StringBuilder();
                     sb.AppendLine("UPDATE " + HeaderTableName + " SET");
