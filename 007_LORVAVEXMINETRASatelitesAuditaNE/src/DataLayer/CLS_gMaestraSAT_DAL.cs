@@ -251,7 +251,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 sqlCommand.AppendLine(string.Format("DECLARE @DATEINITIAL AS DATETIME"));
                 sqlCommand.AppendLine(string.Format("DECLARE @V_UUIDREL AS NVARCHAR(MAX)"));
                 sqlCommand.AppendLine(string.Format("DECLARE @V_UUID AS NVARCHAR(MAX)"));
-                sqlCommand.AppendLine(string.Format("SET @DATEINITIAL=CAST(CAST({0} AS NVARCHAR(4)) + '-' + CAST({1} AS NVARCHAR(2)) + '-' + '01' AS DATETIME)", Anio, Mes));
+                sqlCommand.AppendLine(string.Format("SET @DATEINITIAL=CAST(CAST({0} AS NVARCHAR(4)) + RIGHT('0' + CAST({1} AS NVARCHAR(2)), 2) + '01' AS DATETIME)", Anio, Mes));
                 sqlCommand.AppendLine(string.Format("SELECT {0}, {1} INTO #RELACIONADOS FROM {2} WHERE NUM_DOC>0 AND {3} >=@DATEINITIAL AND ISNULL({1},'')<>'' AND ({4} = '01' OR {4} = '03') AND LEN(ISNULL({1},''))=36", FieldsComprobante.UUID, FieldsComprobante.CfdiRelacionadoUUID, GComprobanteTableTemp, FieldsComprobante.FechaTimbrado, FieldsComprobante.CfdiRelacionadoTipoRelacion));
                 sqlCommand.AppendLine(string.Format("DECLARE #UUIDSRELATIONS CURSOR LOCAL FOR SELECT {0}, {1} FROM {2} WHERE NUM_DOC>0 AND {3} >=@DATEINITIAL AND ISNULL({1},'')<>'' AND ({4} = '01' OR {4} = '03') AND LEN(ISNULL({1},''))>36", FieldsComprobante.UUID, FieldsComprobante.CfdiRelacionadoUUID, GComprobanteTableTemp, FieldsComprobante.FechaTimbrado, FieldsComprobante.CfdiRelacionadoTipoRelacion));
                 sqlCommand.AppendLine(string.Format("OPEN #UUIDSRELATIONS FETCH NEXT FROM #UUIDSRELATIONS INTO @V_UUID, @V_UUIDREL"));
