@@ -395,8 +395,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                             if (Nomina.Receptor != null && Nomina.Version == "1.2")
                             {
                                
-                                ComprobanteNomina.total = Nomina.TotalPercepciones - Nomina.TotalDeducciones;
-                                ComprobanteNomina.subTotal = Nomina.TotalPercepciones;
+                                ComprobanteNomina.total = (Nomina.TotalPercepciones + Nomina.TotalOtrosPagos) - Nomina.TotalDeducciones;
+                                ComprobanteNomina.subTotal = Nomina.TotalPercepciones + Nomina.TotalOtrosPagos;
                                 string nomina12str = BuildNomina12String(MaestraInfo, ComprobanteHeaderTableName, Nomina, gReciboSATTablename, ComprobanteNomina);
                                 str.AppendLine(nomina12str);
                             }
