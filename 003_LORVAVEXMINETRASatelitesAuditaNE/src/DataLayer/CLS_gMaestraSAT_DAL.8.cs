@@ -277,7 +277,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 SQL.AppendLine(string.Format("SET @ANIO ={0}", ANIO));
                 SQL.AppendLine(string.Format("SET @MES ={0}", MES));
                 SQL.AppendLine(string.Format("SET @PORFECHATIMBRADO ={0}", FILTROFECHA));
-                SQL.AppendLine(string.Format("SET @ORIGEN ='{0}'", ORIGEN));
+                SQL.AppendLine(string.Format("SET @ORIGEN ='{0}'", (ORIGEN == null ? string.Empty : string.Join(",", ORIGEN.Split(',').Select(x => "'" + x.Trim().Trim('\'').Replace("'", "''") + "'"))).Replace("'", "''")));
                 SQL.AppendLine("CREATE TABLE #RESULT(IDGMAESTRA INT, UUID NVARCHAR(50) NOT NULL UNIQUE, ORIGEN NVARCHAR(50), TIPOCOMPROBANTE NVARCHAR(50), SERIE NVARCHAR(50), FOLIO NVARCHAR(50), RFC NVARCHAR(30), RAZONSOCIAL NVARCHAR(300), FECHATIMBRADO DATETIME, FECHAFACTURACION DATETIME, SUBTOTAL FLOAT, IVA FLOAT, TOTAL FLOAT, MONEDA NVARCHAR(50), TIPOCAMBIO FLOAT, ESTATUSSAT NVARCHAR(50), ESTATUSEMPRESA NVARCHAR(50), ESTATUSINTERNO NVARCHAR(100))");
                 SQL.AppendLine("SET @QUERY = N'");
                 SQL.AppendLine("SELECT NUM_DOC, UUID, ORIGEN, TIPOCOMPROBANTE, SERIE, FOLIO, ");
