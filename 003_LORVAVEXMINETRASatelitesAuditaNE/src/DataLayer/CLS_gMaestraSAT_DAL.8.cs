@@ -360,6 +360,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             StringBuilder SQL = new StringBuilder();
             DataTable DT;
             string ListUUID = string.Empty;
+            List<DataRow> Exportados = new List<DataRow>();
             Oracle.ManagedDataAccess.Client.OracleConnection Conn;
             Conn = new Oracle.ManagedDataAccess.Client.OracleConnection(string.Format("Data Source=(DESCRIPTION=(ADDRESS=(PROTOCOL={0})(HOST={1})(PORT={2}))(CONNECT_DATA=(SERVICE_NAME={3})));User Id = {4}; Password = {5}; Connection Timeout=60; ", m_protocolo, m_Servidor, m_puerto, m_Service_Name, m_usuario, m_password));
 
@@ -390,11 +391,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         {
                             i++;
                             SP.SetWaitFormDescription("Exportando " +i+" de "+DT_Aud.Rows.Count);
-                            row["Exportado"] = "Exportado";
+                            Exportados.Add(row);
                             NewRow = dts.Tables[TablaCancelaciones].NewRow();
                             NewRow["FACT_UUID"] = row["UUIDSAT"].ToString();
                             NewRow["FACT_FCARGA"] = DateTime.Today.Year.ToString() + DateTime.Today.Month.ToString().PadLeft(2, '0') + DateTime.Today.Day.ToString().PadLeft(2, '0');
-                            NewRow["FACT_HCARGA"] = DateTime.Now.Hour.ToString().PadLeft(2, '0') + DateTime.Now.Minute.ToString().PadLeft(2, '0') + DateTime.Now.Second.ToString().PadLeft(2, '0');
+                            NewRow["FACT_HCARGA"] = DateTime.Now.ToString("HHmmss");
                             NewRow["FACT_FCANC"] = row["FechaNum"].ToString();
                             dts.Tables[TablaCancelaciones].Rows.Add(NewRow);
                         }
@@ -428,11 +429,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     {
                         u++;
                         SP.SetWaitFormDescription("Exportando " + u + " de " + DT_Aud.Rows.Count);
-                        aud["Exportado"] = "Exportado";
+                        Exportados.Add(aud);
                         NewRow = dts.Tables[TablaCancelaciones].NewRow();
                         NewRow["FACT_UUID"] = aud["UUIDSAT"].ToString();
                         NewRow["FACT_FCARGA"] = DateTime.Today.Year.ToString() + DateTime.Today.Month.ToString().PadLeft(2, '0') + DateTime.Today.Day.ToString().PadLeft(2, '0');
-                        NewRow["FACT_HCARGA"] = DateTime.Now.Hour.ToString().PadLeft(2, '0') + DateTime.Now.Minute.ToString().PadLeft(2, '0') + DateTime.Now.Second.ToString().PadLeft(2, '0');
+                        NewRow["FACT_HCARGA"] = DateTime.Now.ToString("HHmmss");
                         NewRow["FACT_FCANC"] = aud["FechaNum"].ToString();
                         dts.Tables[TablaCancelaciones].Rows.Add(NewRow);
                     }
@@ -447,6 +448,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     Tran.Rollback();
                     Conn.Close();
                     throw new Exception(e.Message);
+                }
+                foreach (DataRow Exportado in Exportados)
+                {
+                    Exportado["Exportado"] = "Exportado";
                 }
                 Conn.Dispose();
                 return DT_Aud;
