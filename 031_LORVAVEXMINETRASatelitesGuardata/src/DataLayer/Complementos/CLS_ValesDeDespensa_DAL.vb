@@ -82,8 +82,8 @@ Public Class CLS_ValesDeDespensa_DAL
                     If IsDBNull(Row("total")) = False Then .total = Row("total")
                     If IsDBNull(Row("UUID")) = False Then .UUID = Row("UUID")
 
-                    ' Details are loaded only for a positive Id. When the detail table has no rows
-                    ' or the read fails, Detalle is set to Nothing, not to an empty list.
+                    ' Details are loaded only for a positive Id. When the detail table has no rows,
+                    ' Detalle is set to Nothing, not to an empty list.
                     If .Id > 0 Then .Detalle = GetDetalle(.Id)
                 End With
             End If
@@ -196,7 +196,7 @@ Public Class CLS_ValesDeDespensa_DAL
                     Dim Detail As New List(Of List(Of MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues))
                     Dim Row As List(Of MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues)
 
-                    For Each item As CLS_ValesDeDespensaDET_Info In ValesDeDespensaInfo.Detalle
+                    For Each item As CLS_ValesDeDespensaDET_Info In If(ValesDeDespensaInfo.Detalle, New List(Of CLS_ValesDeDespensaDET_Info))
                         Row = New List(Of Common.DataLayer.CLS_FieldValues)
                         With item
                             Row.Add(New Common.DataLayer.CLS_FieldValues("identificador", .identificador, eBOOK.DataLayer.ModEnums.FieldType.Texto))
@@ -239,8 +239,8 @@ Public Class CLS_ValesDeDespensa_DAL
 #End Region
 
     ''' <summary>
-    ''' Returns Nothing, not an empty list, when there are no rows or any error occurs. The
-    ''' exception is discarded, so a failed read looks the same as a record with no lines.
+    ''' Returns Nothing, not an empty list, when there are no rows or no detail table. Any other
+    ''' error is thrown again.
     ''' </summary>
     Public Function GetDetalle(ByVal Id As Integer) As List(Of CLS_ValesDeDespensaDET_Info)
         Dim SQLString As String = String.Empty
@@ -259,7 +259,8 @@ Public Class CLS_ValesDeDespensa_DAL
             End If
 
         Catch ex As Exception
-            Return Nothing
+            If String.IsNullOrEmpty(SQLString) Then Return Nothing
+            Throw
         End Try
         Return Nothing
 
