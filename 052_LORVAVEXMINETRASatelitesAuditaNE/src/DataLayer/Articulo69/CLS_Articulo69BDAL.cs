@@ -978,7 +978,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 {
                     // ListaID must be a comma-separated list of integers. Estatus is written as an
                     // escaped literal.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", HeaderTable, EscapeSqlValue(Estatus), FormatIdList(ListaID)), ConnectionString));
+                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2}); SELECT @@ROWCOUNT;", HeaderTable, EscapeSqlValue(Estatus), FormatIdList(ListaID)), ConnectionString));
                 }
                 // -1 means the book table could not be resolved and nothing was updated.
                 return -1;
@@ -1498,9 +1498,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     sb.AppendLine("BEGIN  ");
                     sb.AppendLine("insert into #Articulo69B ");
                     sb.AppendLine("select top 1 A69B.num_doc,A69B.rfc,A69B.RazonSocial, A69B.Tipo,A69B.InfoSATpresunto, A69B.InfoDOFpresunto, A69B.InfoDesvirtuaron, A69B.InfoDefinitivo, A69B.FechaSATpresunto, A69B.FechaDOFpresunto,");
-                    // The list dates are selected as FechaActualizacionLista then FechaListaSAT,
+                    // The list dates are selected as FechaListaSAT then FechaActualizacionLista,
                     // the same order as the temporary table columns.
-                    sb.AppendLine("A69B.FechaSATdesvirtuaron,A69B.FechaDOFdesvirtuaron,A69B.FechaSATdefinitivo,A69B.FechaDOFdefinitivo, A69B.FechaActualizacionLista,A69B.FechaListaSAT,A69B.IsArticulo69,A69B.EstatusInvestigacion,A69B.Origen,0,Dc.Adjunto ");
+                    sb.AppendLine("A69B.FechaSATdesvirtuaron,A69B.FechaDOFdesvirtuaron,A69B.FechaSATdefinitivo,A69B.FechaDOFdefinitivo, A69B.FechaListaSAT,A69B.FechaActualizacionLista,A69B.IsArticulo69,A69B.EstatusInvestigacion,A69B.Origen,0,Dc.Adjunto ");
                     sb.AppendLine(String.Format("from {0} A69B", HeaderTableName));
                     sb.AppendLine(String.Format("left outer join  #DocDi Dc on A69B.RFC collate SQL_Latin1_General_CP1_CI_AS =Dc.RFC "));
                     sb.AppendLine(string.Format("where A69B.num_doc>0 and A69B.RFC=@RFC order by A69B.FHA_ALTA desc", HeaderTableName));
@@ -1855,7 +1855,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 {
                     // A book row is soft-deleted only when its RFC has no active client row and no
                     // active supplier row. The method returns 1 whenever the statement is issued,
-                    // regardless of how many rows changed.
+                    // regardless of how many rows changed. A book that does not resolve is
+                    // replaced by the other one, which both joins then test.
+                    if (string.IsNullOrEmpty(HeaderTableNameClientes)) HeaderTableNameClientes = HeaderTableNameProveedore;
+                    if (string.IsNullOrEmpty(HeaderTableNameProveedore)) HeaderTableNameProveedore = HeaderTableNameClientes;
                     SqlHelper.ExecuteDatatable(string.Format("UPDATE A SET A.NUM_DOC = A.NUM_DOC * -1 from {0} A left join {1} c on A.rfc = c.rfc AND (C.NUM_DOC > 0)  LEFT JOIN {2} P ON A.RFC = P.RFC AND (P.NUM_DOC > 0) where(c.rfc is null) AND(P.RFC IS NULL) AND (A.NUM_DOC > 0) ", HeaderTableName, HeaderTableNameClientes, HeaderTableNameProveedore), ConnectionString, 999);
                     return 1;
                 }
