@@ -184,7 +184,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
             // MXN or the rate is null or zero. Non-ingreso documents are negated. For example, 100
             // USD at 17.5 gives 1750, or -1750 for a credit note.
             Query.AppendLine("case when TipoComprobanteSAT = 'ingreso' then case when MonedaSAT = 'MXN' or isnull(TipoCambioSAT,0)= 0 then TotalSAT else TotalSAT* TipoCambioSAT end  else case when MonedaSAT = 'MXN'or isnull(TipoCambioSAT,0)= 0 then TotalSAT *-1 else TotalSAT* TipoCambioSAT *-1 end end as TotalSAT,");
-            Query.AppendLine("MonedaSAT,VersionSAT,FormaDePagoSAT,MetodoDePagoSAT, cast((0) as bit) as Marcar,OrigenSAT AS Origen, convert(bit, CanceladoSAT) as Cancelado, case when TipoComprobanteSAT='ingreso' then 'Factura' when TipoComprobanteSAT = 'pago' then 'Pago' when TipoComprobanteSAT = 'trasaldo' then 'Traslado' else  'Nota de Crédito' end as TipoComprobante");
+            Query.AppendLine("MonedaSAT,VersionSAT,FormaDePagoSAT,MetodoDePagoSAT, cast((0) as bit) as Marcar,OrigenSAT AS Origen, convert(bit, CanceladoSAT) as Cancelado, case when TipoComprobanteSAT='ingreso' then 'Factura' when TipoComprobanteSAT = 'pago' then 'Pago' when TipoComprobanteSAT = 'traslado' then 'Traslado' else  'Nota de Crédito' end as TipoComprobante");
             Query.AppendLine("into #auditanet");
             Query.AppendLine("from #fact_auditanet fa inner join gMaestraSAT GMS on fa.NUM_DOC = GMS.NUM_DOC");
 
@@ -192,7 +192,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
             Query.AppendLine("--Paso 5.Guardar en una tabla temporal todos los datos de las facturas encontradas en guardata");
             Query.AppendLine("select cast((0) as bit) as IsAuditaNet, cast((1) as bit) as IsGuardata, GM.NUM_DOC, Serie as SerieSAT, Folio as FolioSAT, FechaFacturacion as FechaFacturacionSAT, FechaTimbrado as FechaTimbradoSAT, case Origen when 'Proveedores' then RFCEmisor else RFCReceptor end as RFC, case Origen when 'Proveedores' then RazonSocialEmisor else RazonSocialReceptor end as RazonSocialReceptorSAT,UUID as UUIDSAT, Descuento as DescuentoSAT,");
             Query.AppendLine("case when TipoComprobante = 'ingreso' then case when Moneda = 'MXN' or isnull(TipoCambio,0)= 0 then Total else Total* TipoCambio end  else case when Moneda = 'MXN'or isnull(TipoCambio,0)= 0 then Total *-1 else Total* TipoCambio *-1 end end as TotalSAT,");
-            Query.AppendLine("Moneda, Version, FormaDePago, MetodoDePago, cast((0) as bit) as Marcar, GM.Origen AS Origen, Convert(bit, Cancelado) as Cancelado, case when TipoComprobante='ingreso' then 'Factura' when TipoComprobante = 'pago' then 'Pago' when TipoComprobante = 'trasaldo' then 'Traslado' else  'Nota de Crédito' end as TipoComprobante");
+            Query.AppendLine("Moneda, Version, FormaDePago, MetodoDePago, cast((0) as bit) as Marcar, GM.Origen AS Origen, Convert(bit, Cancelado) as Cancelado, case when TipoComprobante='ingreso' then 'Factura' when TipoComprobante = 'pago' then 'Pago' when TipoComprobante = 'traslado' then 'Traslado' else  'Nota de Crédito' end as TipoComprobante");
             Query.AppendLine("into #guardata");
             Query.AppendLine("from #fact_guardata fg inner join @gMaestra GM on fg.num_doc = GM.num_doc");
 
@@ -1063,7 +1063,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     cons.AppendLine("insert into #Articulo69 ");
 
                     cons.AppendLine("select top 1 A69.num_doc,A69.rfc,A69.RazonSocial,A69.Tipo,A69.IsArticulo69,");
-                    cons.AppendLine("A69.EstatusInvestigacion,A69.[Message],A69.Persona,A69.FechaInicial,A69.FechaPublicacion,A69.FechaActualizacionLista,A69.FechaListaSAT,A69.Origen,0,Dc.Adjunto");
+                    cons.AppendLine("A69.EstatusInvestigacion,A69.[Message],A69.Persona,A69.FechaInicial,A69.FechaPublicacion,A69.FechaListaSAT,A69.FechaActualizacionLista,A69.Origen,0,Dc.Adjunto");
 
                     cons.AppendLine(string.Format("from {0} A69", HeaderTableName));
                     cons.AppendLine(string.Format("left outer join  #DocDi Dc on A69.RFC collate SQL_Latin1_General_CP1_CI_AS =Dc.RFC "));
@@ -2011,7 +2011,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (DATATABLE_LN.Rows.Count > 0)
                 {
                     Random random = new Random();
-                    int randomNumber = random.Next(0, (DATATABLE_LN.Rows.Count - 1));
+                    int randomNumber = random.Next(0, DATATABLE_LN.Rows.Count);
                     string estatus = DATATABLE_LN.Rows[randomNumber]["Tipo"].ToString();
                     DataRow RowPruebas = Dt_Pruebas.NewRow();
                     RowPruebas["Archivo"] = localFile;
@@ -2625,7 +2625,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 if (!string.IsNullOrEmpty(eClientHeaderName) || !string.IsNullOrEmpty(eSupplierHeaderName))
                 {
                     // Soft-deletes book rows whose RFC matches no active client and no active
-                    // supplier. Both left joins must miss for a row to be hidden.
+                    // supplier. Both left joins must miss for a row to be hidden. A book that does
+                    // not resolve is replaced by the other one, which both joins then test.
+                    if (string.IsNullOrEmpty(eClientHeaderName)) eClientHeaderName = eSupplierHeaderName;
+                    if (string.IsNullOrEmpty(eSupplierHeaderName)) eSupplierHeaderName = eClientHeaderName;
                     var datatable = SqlHelper.ExecuteDatatable(
                          $"UPDATE A SET A.NUM_DOC = A.NUM_DOC * -1 from {HeaderTableName} A left join {eClientHeaderName} c on A.rfc = c.rfc AND (C.NUM_DOC > 0) " +
                          $"LEFT JOIN {eSupplierHeaderName} P ON A.RFC = P.RFC AND (P.NUM_DOC > 0) where(c.rfc is null) AND(P.RFC IS NULL) AND(A.NUM_DOC > 0) ",
