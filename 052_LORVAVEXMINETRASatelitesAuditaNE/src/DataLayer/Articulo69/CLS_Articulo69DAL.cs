@@ -979,7 +979,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     // ListaID is a comma list of NUM_DOCs. The status applies to every listed row,
                     // active or not.
                     return Convert.ToInt32(SqlHelper.ExecuteScalar(
-                    string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", headerTableName, EscapeSql(Estatus), ToSqlInList(ListaID)), ConnectionString));
+                    string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2}); SELECT @@ROWCOUNT;", headerTableName, EscapeSql(Estatus), ToSqlInList(ListaID)), ConnectionString));
                 }
 
                 return -1;
