@@ -902,7 +902,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                 {
                     // ToIdList turns each id into an integer, so one id that is not numeric throws
                     // before any row is changed.
-                    String sql = String.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", TableName, EscapeSql(Estatus), ToIdList(ListaID));
+                    String sql = String.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2}); SELECT @@ROWCOUNT;", TableName, EscapeSql(Estatus), ToIdList(ListaID));
 
                     return Convert.ToInt32(SqlHelper.ExecuteScalar(sql, this.ConnectionString));
                 }
