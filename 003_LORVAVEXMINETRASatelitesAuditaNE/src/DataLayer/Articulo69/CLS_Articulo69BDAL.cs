@@ -690,7 +690,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69 {
                 string HeaderTableName = maestra.GetHeaderTableName(BookName);
                 List<CLS_EstatusInvestigacionInfo> investigacionInfos = new List<CLS_EstatusInvestigacionInfo>();
                 if (!string.IsNullOrEmpty(HeaderTableName)) {
-                    string sql = string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2});", HeaderTableName, EscapeSql(Estatus), CLS_Articulo69DAL.ToIdList(ListaID));
+                    string sql = string.Format("UPDATE {0} SET EstatusInvestigacion = '{1}' WHERE NUM_DOC in ({2}); SELECT @@ROWCOUNT;", HeaderTableName, EscapeSql(Estatus), CLS_Articulo69DAL.ToIdList(ListaID));
                     return Convert.ToInt32(SqlHelper.ExecuteScalar(sql, ConnectionString));
                 } else {
                     return -1;
