@@ -330,7 +330,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.DataLayer
 
                 this.mHeaderTableName = functions.GetHeaderTableName(BookName);
                 if (!string.IsNullOrEmpty(this.mHeaderTableName))
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("Delete from {0} WHERE BK_EstatusInvestigacion_Id = {1}", mHeaderTableName, id), this.ConnectionString));
+                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("Delete from {0} WHERE BK_EstatusInvestigacion_Id = {1}; SELECT @@ROWCOUNT;", mHeaderTableName, id), this.ConnectionString));
 
                 return int.MinValue;
             }
