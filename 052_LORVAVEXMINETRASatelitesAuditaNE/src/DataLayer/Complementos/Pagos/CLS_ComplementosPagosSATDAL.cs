@@ -243,7 +243,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                 // its own UUID, with an empty payment list.
                                 if (infoPagosList.Count == 0)
                                 {
-                                    dalGMaestraSAT.Save2CP(infogmaestra, infocomprobantecp, headerTableName, headerTableName2, headerTableName3, headerTableName4, headerTableName5, ref numdoc, infoPagosList);
+                                    string retorno = dalGMaestraSAT.Save2CP(infogmaestra, infocomprobantecp, headerTableName, headerTableName2, headerTableName3, headerTableName4, headerTableName5, ref numdoc, infoPagosList);
+                                    if (!string.IsNullOrEmpty(retorno))
+                                    {
+                                        throw new Exception(retorno);
+                                    }
                                 }
                                 else
                                 {
@@ -373,10 +377,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                                 prefijo = "";
                             }
 
-                            // The list is recreated for each non-skipped complement element. When
-                            // several such elements exist, only the payments of the last one are
-                            // returned.
-                            infoPagoList = new List<CLS_PagoSATInfo>();
+                            // The list is shared by every non-skipped complement element, so the
+                            // payments of all of them are returned.
                             CLS_PagoSATInfo infoPago;
                             XmlNodeList childPagos = null;
 
