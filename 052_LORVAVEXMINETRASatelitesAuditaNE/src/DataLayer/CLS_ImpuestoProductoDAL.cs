@@ -1354,10 +1354,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
                                                     if (concepto.Impuestos.Retenciones != null && concepto.Impuestos.Retenciones.Count > 0)
                                                     {
-                                                        // A concept that has both transfers and withholdings
-                                                        // keeps only its transfers. The row's message notes
-                                                        // that the withholdings were left out.
-                                                        if (concepto.Impuestos.Traslados != null && 0 < concepto.Impuestos.Traslados.Count)
+                                                        // The withholdings are imported whether or not the
+                                                        // concept also has transfers.
+                                                        if (0 == concepto.Impuestos.Retenciones.Count)
                                                         {
                                                             if (!msj.Contains("Impuestos Retenidos Importados"))
                                                             {
@@ -1440,14 +1439,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                         }
                         catch (Exception ex)
                         {
-                            // On an error the callback gets no row object, only the accumulated
+                            // On an error the callback gets the record's row with the accumulated
                             // message.
                             msj += ex.Message;
                             CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                             {
                                 StepCustom = "UPDATEROW",
                                 BoolValue = true,
-                                Obj = null,
+                                Obj = dt.Rows[i],
                                 MssgGral = msj
                             });
 
