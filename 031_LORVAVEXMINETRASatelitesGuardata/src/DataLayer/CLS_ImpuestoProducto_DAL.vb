@@ -281,9 +281,10 @@ Public Class CLS_ImpuestoProducto_DAL
             EnegiaScript.AppendLine("commit tran; ")
             EnegiaScript.AppendLine("end try ")
             ' If any statement in the batch fails, the inserts and the folio update are rolled
-            ' back together. This T-SQL catch does not re-raise the error.
+            ' back together, and the catch then re-raises the error.
             EnegiaScript.AppendLine("begin catch ")
             EnegiaScript.AppendLine("rollback tran; ")
+            EnegiaScript.AppendLine("throw; ")
             EnegiaScript.AppendLine("end catch ")
             If Not String.IsNullOrEmpty(EnegiaScript.ToString()) Then SqlHelper.ExecuteNonQuery(EnegiaScript.ToString(), ConnectionString, 999)
         Catch ex As Exception
