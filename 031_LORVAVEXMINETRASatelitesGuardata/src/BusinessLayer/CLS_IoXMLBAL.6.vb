@@ -273,10 +273,13 @@ Namespace BusinessLayer
                     .Folio = objComprobante.folio
                     .FormaDePago = objComprobante.formaDePago
                     .IdgMaestra = Id
-                    ' Only the first transferred tax amount at invoice level is stored as Iva. Any
-                    ' further Traslados are ignored.
+                    ' Only the IVA transfers at invoice level are added to Iva. For example, IEPS 80
+                    ' followed by IVA 160 gives Iva = 160.
                     If objComprobante.Impuestos.Traslados.Count > 0 Then
-                        .Iva = Convert.ToDouble(objComprobante.Impuestos.Traslados.Item(0).importe)
+                        .Iva = 0
+                        For Each Traslado As Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado In objComprobante.Impuestos.Traslados
+                            If Traslado.impuesto = Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then .Iva += Convert.ToDouble(Traslado.importe)
+                        Next
                     End If
                     .NoCertificadoSAT = ds.Tables("TimbreFiscalDigital").Rows(0)("noCertificadoSAT").ToString
                     .ReceptorCalle = objComprobante.Receptor.Domicilio.calle
