@@ -75,10 +75,13 @@ Namespace BusinessLayer
                     .Folio = Comprobante.Folio
                     .FormaDePago = Comprobante.FormaPago
                     .IdgMaestra = 0
-                    ' Only the first transferred tax of the invoice is stored in Iva. When there
-                    ' are no transfers, Iva is left unchanged.
+                    ' Only the IVA transfers (Impuesto "002") of the invoice are added to Iva. When
+                    ' there are no transfers, Iva is left unchanged.
                     If Comprobante.Impuestos.Traslados.Count > 0 Then
-                        .Iva = Comprobante.Impuestos.Traslados.Item(0).Importe
+                        .Iva = 0
+                        For Each Traslado As Facturak.EntityObjects.cfdv3_3.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                            If Traslado.Impuesto = "002" Then .Iva += Traslado.Importe
+                        Next
                     End If
                     .NoCertificadoSAT = _dsPrincipal.Tables("TimbreFiscalDigital").Rows(0).Item("noCertificadoSAT").ToString()
 
