@@ -89,13 +89,12 @@ Namespace BusinessLayer
                                 Info("Subtotal") = Comprobante.subTotal
                                 Info("Total") = Comprobante.total
 
-                                If Comprobante.Impuestos.Traslados.Count > 0 Then
-                                    ' In 2.2 and 3.2 only the first traslado counts as Iva,
-                                    ' whatever tax it carries; an empty list gives 0.
-                                    Info("Iva") = Comprobante.Impuestos.Traslados(0).importe
-                                Else
-                                    Info("Iva") = 0
-                                End If
+                                ' In 2.2 and 3.2 only the IVA traslados add to Iva; an empty
+                                ' list gives 0.
+                                Info("Iva") = 0
+                                For Each Traslado As Facturak.EntityObjects.cfdv2_2.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                                    If Traslado.impuesto = Facturak.EntityObjects.cfdv2_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then Info("Iva") = Info("Iva") + Traslado.importe
+                                Next
 
                                 ' Converts the stored value to Date. A value that cannot be
                                 ' converted throws, and the file is logged as failed.
@@ -176,12 +175,10 @@ Namespace BusinessLayer
                                 Info("Subtotal") = Comprobante.subTotal
                                 Info("Total") = Comprobante.total
 
-                                If Comprobante.Impuestos.Traslados.Count > 0 Then
-                                    Info("Iva") = Comprobante.Impuestos.Traslados(0).importe
-
-                                Else
-                                    Info("Iva") = 0
-                                End If
+                                Info("Iva") = 0
+                                For Each Traslado As Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                                    If Traslado.impuesto = Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then Info("Iva") = Info("Iva") + Traslado.importe
+                                Next
 
                                 ' The table may lack a Retencion column and Impuestos may be
                                 ' missing. Any error is ignored and Retencion stays unset.
