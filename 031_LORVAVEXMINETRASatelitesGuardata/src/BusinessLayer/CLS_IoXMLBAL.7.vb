@@ -80,10 +80,13 @@ Partial Public Class CLS_IoXMLBAL
                 .Folio = Comprobante.folio
                 .FormaDePago = Comprobante.formaDePago
                 .IdgMaestra = Id
-                ' Only the first transferred tax amount is stored as Iva. With none, Iva keeps
-                ' whatever the passed-in record already held.
+                ' Only the IVA transfers are added to Iva. With none, Iva keeps whatever the
+                ' passed-in record already held.
                 If Comprobante.Impuestos.Traslados.Count > 0 Then
-                    .Iva = Convert.ToDouble(Comprobante.Impuestos.Traslados(0).importe)
+                    .Iva = 0
+                    For Each Traslado As Facturak.EntityObjects.cfdv2_2.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                        If Traslado.impuesto = Facturak.EntityObjects.cfdv2_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then .Iva += Convert.ToDouble(Traslado.importe)
+                    Next
                 End If
 
                 'Informacion del Receptor
@@ -216,9 +219,12 @@ Partial Public Class CLS_IoXMLBAL
                 ' given its id afterwards.
                 .IdgMaestra = 0 'Esto se debera actualizar despues de haber hecho el llenado optimo
 
-                ' As in 2.2, only the first transferred tax amount becomes Iva.
+                ' As in 2.2, only the IVA transfers are added to Iva.
                 If Comprobante.Impuestos.Traslados.Count > 0 Then
-                    .Iva = Convert.ToDouble(Comprobante.Impuestos.Traslados(0).importe)
+                    .Iva = 0
+                    For Each Traslado As Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                        If Traslado.impuesto = Facturak.EntityObjects.cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then .Iva += Convert.ToDouble(Traslado.importe)
+                    Next
                 End If
 
                 .NoCertificadoSAT = dsComprobante.Tables("TimbreFiscalDigital").Rows(0).Item("noCertificadoSAT").ToString
