@@ -262,9 +262,12 @@ Partial Public Class CLS_IoXMLBAL
                 .Folio = comp.folio
                 .FormaDePago = comp.formaDePago
                 .IdgMaestra = Id 'Se utiliza para relacionar la tabla maestra con la tabla detalle de cfds
-                ' Only the first transferred tax amount becomes Iva. With no transfers, Iva keeps
-                ' whatever value it already had.
-                If Not comp.Impuestos.Traslados.Count <= 0 Then .Iva = Convert.ToDouble(comp.Impuestos.Traslados.Item(0).importe)
+                ' Only the IVA transfers are added to Iva. With no transfers, Iva keeps whatever
+                ' value it already had.
+                If Not comp.Impuestos.Traslados.Count <= 0 Then .Iva = 0
+                For Each Traslado As cfdv3_2.ComprobanteImpuestosTraslado In comp.Impuestos.Traslados
+                    If Traslado.impuesto = cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then .Iva += Convert.ToDouble(Traslado.importe)
+                Next
                 .NoCertificadoSAT = ds.Tables("cfdi:Comprobante").Rows(0).Item("noCertificado").ToString
                 .ReceptorCalle = comp.Receptor.Domicilio.calle
                 .ReceptorCodigoPostal = comp.Receptor.Domicilio.codigoPostal
