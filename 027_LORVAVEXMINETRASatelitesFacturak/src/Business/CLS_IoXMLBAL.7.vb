@@ -72,10 +72,13 @@ Namespace Business
                     .FormaDePago = Comprobante.formaDePago
                     .IdgMaestra = Id
 
-                    ' Only the first transferred tax is used as Iva. With no transfers, Iva keeps
+                    ' Only the IVA transfers are added to Iva. With no transfers, Iva keeps
                     ' whatever value the record already had.
                     If Comprobante.Impuestos.Traslados.Count > 0 Then
-                        .Iva = CDbl(Comprobante.Impuestos.Traslados(0).importe)
+                        .Iva = 0
+                        For Each Traslado As cfdv2_2.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                            If Traslado.impuesto = cfdv2_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then .Iva += CDbl(Traslado.importe)
+                        Next
                     End If
 
                     .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
@@ -213,7 +216,10 @@ Namespace Business
                     .IdgMaestra = 0
 
                     If Comprobante.Impuestos.Traslados.Count > 0 Then
-                        .Iva = CDbl(Comprobante.Impuestos.Traslados(0).importe)
+                        .Iva = 0
+                        For Each Traslado As cfdv3_2.ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                            If Traslado.impuesto = cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then .Iva += CDbl(Traslado.importe)
+                        Next
                     End If
 
                     ' The SAT certificate number, seals and UUID all come from the same first row
