@@ -61,10 +61,13 @@ Partial Public Class CLS_IoXMLBAL
                 .Folio = Comprobante.Folio
                 .FormaDePago = Comprobante.FormaPago
                 .IdgMaestra = 0
-                ' Only the first transferred tax total is kept as Iva. Comprobante.Impuestos must
-                ' not be Nothing. With Traslados of 160.00 and 8.00, Iva becomes 160.00.
+                ' Only the IVA transfers (Impuesto "002") are added to Iva. Comprobante.Impuestos
+                ' must not be Nothing. With IEPS 8.00 followed by IVA 160.00, Iva becomes 160.00.
                 If Comprobante.Impuestos.Traslados.Count > 0 Then
-                    .Iva = Comprobante.Impuestos.Traslados(0).Importe
+                    .Iva = 0
+                    For Each Traslado As ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
+                        If Traslado.Impuesto = "002" Then .Iva += Traslado.Importe
+                    Next
                 End If
                 .NoCertificadoSAT = xmlDataSet.Tables("TimbreFiscalDigital").Rows(0)("NoCertificadoSAT").ToString
                 .Confirmacion = Comprobante.Confirmacion
