@@ -162,14 +162,12 @@ Namespace Business
                             actRow("Total") = comprobante2_2.total
 
                             'Recorremos a la información de los renglones de los impuestos trasladados
-                            If comprobante2_2.Impuestos.Traslados.Count > 0 Then
-                                ' Unlike 3.3, this takes the importe of the first transferred tax
-                                ' whatever its type. Example: traslados of 16.00 then 3.00 store
-                                ' 16.00.
-                                actRow("Impuesto") = comprobante2_2.Impuestos.Traslados(0).importe
-                            Else
-                                actRow("Impuesto") = 0
-                            End If
+                            ' As in 3.3, only the IVA traslados are summed. Example: IEPS 3.00
+                            ' then IVA 16.00 store 16.00.
+                            actRow("Impuesto") = 0
+                            For Each traslados As cfdv2_2.ComprobanteImpuestosTraslado In comprobante2_2.Impuestos.Traslados
+                                If traslados.impuesto = cfdv2_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then actRow("Impuesto") += traslados.importe
+                            Next
 
                             '============================================IMPORTAR A PARTIR DE FECHA CFDI
                             fechaCFD = actRow("FechaActual")
@@ -268,11 +266,10 @@ Namespace Business
                             actRow("Total") = Comprobante3_2.total
 
                             'Recorremos a la información de los renglones de los impuestos trasladados
-                            If Comprobante3_2.Impuestos.Traslados.Count > 0 Then
-                                actRow("Impuesto") = Comprobante3_2.Impuestos.Traslados(0).importe
-                            Else
-                                actRow("Impuesto") = 0
-                            End If
+                            actRow("Impuesto") = 0
+                            For Each traslados As cfdv3_2.ComprobanteImpuestosTraslado In Comprobante3_2.Impuestos.Traslados
+                                If traslados.impuesto = cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then actRow("Impuesto") += traslados.importe
+                            Next
 
                             'NOTE: Existe en ese nodo Total de impuestos retenidos que se requiere guardar
                             Try
