@@ -87,4 +87,25 @@ Public Class GuardataJobTests
         Assert.Equal("99-INDEFINIDO", Value("dbo.FN_GETMONTH_NUMNAME('03')").ToString())
     End Sub
 
+    ''' <summary>The import's master record of a 3.3 invoice: Iva is the VAT transfer, not the IEPS one listed before it.</summary>
+    <Fact>
+    Public Sub TheIvaOfAnInvoiceIsItsVatTransfer()
+        Dim Xml As String = Path.Combine(Path.GetTempPath(), "gdc_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(Xml, "<?xml version=""1.0"" encoding=""UTF-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""3.3"" Fecha=""2018-03-01T10:00:00"" SubTotal=""1000.00"" Total=""1248.00"" TipoDeComprobante=""I"">" &
+            "<cfdi:Emisor Rfc=""AAA010101AAA"" Nombre=""Empresa de pruebas""/><cfdi:Receptor Rfc=""XAXX010101000"" UsoCFDI=""G03""/>" &
+            "<cfdi:Impuestos TotalImpuestosTrasladados=""248.00""><cfdi:Traslados>" &
+            "<cfdi:Traslado Impuesto=""003"" TipoFactor=""Tasa"" TasaOCuota=""0.080000"" Importe=""80.00""/>" &
+            "<cfdi:Traslado Impuesto=""002"" TipoFactor=""Tasa"" TasaOCuota=""0.160000"" Importe=""168.00""/>" &
+            "</cfdi:Traslados></cfdi:Impuestos>" &
+            "<cfdi:Complemento><tfd:TimbreFiscalDigital Version=""1.1"" UUID=""6F1A2B3C-0000-4000-8000-000000000001"" FechaTimbrado=""2018-03-01T10:05:00"" SelloCFD=""A"" NoCertificadoSAT=""20001000000300022323"" SelloSAT=""B""/></cfdi:Complemento>" &
+            "</cfdi:Comprobante>")
+        Try
+            Dim Master = New CLS_IoXMLBAL().CreategComprobanteObject3_3(Nothing, Cfdi33.Comprobante.LoadFromFile(Xml), Xml)
+            Assert.Equal(168.0, Master.Iva)
+        Finally
+            File.Delete(Xml)
+        End Try
+    End Sub
+
 End Class
