@@ -979,36 +979,26 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     }
                                                     if (comprobanteConcepto.Impuestos.Retenciones != null && comprobanteConcepto.Impuestos.Retenciones.Count > 0)
                                                     {
-                                                        if (0 == comprobanteConcepto.Impuestos.Retenciones.Count)
+                                                        foreach (Guardata.Core.EntityObjects.cfdv3_3.ComprobanteConceptoImpuestosRetencion Retencion in comprobanteConcepto.Impuestos.Retenciones)
                                                         {
-                                                            if (!errores.Contains("Impuestos Retenidos Importados"))
-                                                            {
-                                                                errores += "Impuestos Retenidos Importados" + ",";
-                                                            }
-                                                        }
-                                                        else
-                                                        {
-                                                            foreach (Guardata.Core.EntityObjects.cfdv3_3.ComprobanteConceptoImpuestosRetencion Retencion in comprobanteConcepto.Impuestos.Retenciones)
-                                                            {
 
-                                                                DataRow currRowAux = dtEncAux.NewRow();
-                                                                currRowAux["CVE_BLOQ"] = info.Id;
-                                                                currRowAux["FHA_ALTA"] = DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
-                                                                currRowAux["USUARIO"] = GLOBAL.gUsuario.Iniciales;
-                                                                currRowAux["NUMDOCPADRE"] = 0;
-                                                                currRowAux["BLQPADRE"] = 0;
-                                                                currRowAux["CONT_ENC"] = 1;
-                                                                currRowAux["Num_Doc"] = (Conseactual + Conse);
-                                                                currRowAux["Base"] = Retencion.Base;
-                                                                currRowAux["IdDetalle"] = IdDet;
-                                                                currRowAux["Importe"] = Retencion.Importe;
-                                                                currRowAux["Impuesto"] = Retencion.Impuesto.ToString();
-                                                                currRowAux["TasaOCuota"] = Retencion.TasaOCuota;
-                                                                currRowAux["Tipo"] = @"Retencion";
-                                                                currRowAux["TipoFactor"] = Retencion.TipoFactor.ToString();
-                                                                dtEncAux.Rows.Add(currRowAux);
-                                                                Conse += 1;
-                                                            }
+                                                            DataRow currRowAux = dtEncAux.NewRow();
+                                                            currRowAux["CVE_BLOQ"] = info.Id;
+                                                            currRowAux["FHA_ALTA"] = DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
+                                                            currRowAux["USUARIO"] = GLOBAL.gUsuario.Iniciales;
+                                                            currRowAux["NUMDOCPADRE"] = 0;
+                                                            currRowAux["BLQPADRE"] = 0;
+                                                            currRowAux["CONT_ENC"] = 1;
+                                                            currRowAux["Num_Doc"] = (Conseactual + Conse);
+                                                            currRowAux["Base"] = Retencion.Base;
+                                                            currRowAux["IdDetalle"] = IdDet;
+                                                            currRowAux["Importe"] = Retencion.Importe;
+                                                            currRowAux["Impuesto"] = Retencion.Impuesto.ToString();
+                                                            currRowAux["TasaOCuota"] = Retencion.TasaOCuota;
+                                                            currRowAux["Tipo"] = @"Retencion";
+                                                            currRowAux["TipoFactor"] = Retencion.TipoFactor.ToString();
+                                                            dtEncAux.Rows.Add(currRowAux);
+                                                            Conse += 1;
                                                         }
                                                     }
                                                 }

@@ -1356,36 +1356,26 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                                                     {
                                                         // The withholdings are imported whether or not the
                                                         // concept also has transfers.
-                                                        if (0 == concepto.Impuestos.Retenciones.Count)
+                                                        foreach (CfdLib.ComprobanteConceptoImpuestosRetencion Retencion in concepto.Impuestos.Retenciones)
                                                         {
-                                                            if (!msj.Contains("Impuestos Retenidos Importados"))
-                                                            {
-                                                                msj += "Impuestos Retenidos Importados,";
-                                                            }
-                                                        }
-                                                        else
-                                                        {
-                                                            foreach (CfdLib.ComprobanteConceptoImpuestosRetencion Retencion in concepto.Impuestos.Retenciones)
-                                                            {
-                                                                DataRow row3 = ImpuestosTable.NewRow();
-                                                                row3["CVE_BLOQ"] = BookInfo.Id;
-                                                                row3["FHA_ALTA"] = System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
-                                                                row3["USUARIO"] = GLOBAL.gUsuario.Iniciales;
-                                                                row3["NUMDOCPADRE"] = 0;
-                                                                row3["BLQPADRE"] = 0;
-                                                                row3["CONT_ENC"] = 1;
-                                                                row3["Num_Doc"] = PostSerieFolio + ActualSerieFolio;
-                                                                row3["Base"] = Retencion.Base;
-                                                                row3["IdDetalle"] = IdDet;
-                                                                row3["Importe"] = Retencion.Importe;
-                                                                row3["Impuesto"] = Retencion.Impuesto.ToString();
-                                                                row3["TasaOCuota"] = Retencion.TasaOCuota;
-                                                                row3["Tipo"] = "Retencion";
-                                                                row3["TipoFactor"] = Retencion.TipoFactor.ToString();
+                                                            DataRow row3 = ImpuestosTable.NewRow();
+                                                            row3["CVE_BLOQ"] = BookInfo.Id;
+                                                            row3["FHA_ALTA"] = System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
+                                                            row3["USUARIO"] = GLOBAL.gUsuario.Iniciales;
+                                                            row3["NUMDOCPADRE"] = 0;
+                                                            row3["BLQPADRE"] = 0;
+                                                            row3["CONT_ENC"] = 1;
+                                                            row3["Num_Doc"] = PostSerieFolio + ActualSerieFolio;
+                                                            row3["Base"] = Retencion.Base;
+                                                            row3["IdDetalle"] = IdDet;
+                                                            row3["Importe"] = Retencion.Importe;
+                                                            row3["Impuesto"] = Retencion.Impuesto.ToString();
+                                                            row3["TasaOCuota"] = Retencion.TasaOCuota;
+                                                            row3["Tipo"] = "Retencion";
+                                                            row3["TipoFactor"] = Retencion.TipoFactor.ToString();
 
-                                                                ImpuestosTable.Rows.Add(row3);
-                                                                ActualSerieFolio++;
-                                                            }
+                                                            ImpuestosTable.Rows.Add(row3);
+                                                            ActualSerieFolio++;
                                                         }
                                                     }
                                                 }
