@@ -528,10 +528,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                                     }
                                 }
                             }
-                            else
-                            {
-                                throw new Exception("El archivo XML no es válido.");
-                            }
                         }
                         catch (Exception ex)
                         {
