@@ -668,7 +668,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                 //se verifica que exista la tabla
                 if (!string.IsNullOrEmpty(HeaderTableName))
                 {
-                    int nRegistrosAfectados = Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};", HeaderTableName, id), ConnectionString));
+                    int nRegistrosAfectados = SqlHelper.ExecuteNonQuery(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};", HeaderTableName, id), ConnectionString);
 
                     return nRegistrosAfectados;
                 }
@@ -695,7 +695,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                 //se verifica que exista la tabla
                 if (!string.IsNullOrEmpty(HeaderTableName))
                 {
-                    int nRegistrosAfectados = Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("DELETE FROM {0};", HeaderTableName), ConnectionString));
+                    int nRegistrosAfectados = SqlHelper.ExecuteNonQuery(string.Format("DELETE FROM {0};", HeaderTableName), ConnectionString);
 
                     return nRegistrosAfectados;
                 }
@@ -755,10 +755,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
 
             dynamic excelapp = Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046")));
 
-            foreach (dynamic workSheet in excelapp.Workbooks.Open(FileName).Sheets)
+            try
             {
-                archivo = "Select * from [" + workSheet.Name + "$]";
-                SheetName = workSheet.Name;
+                foreach (dynamic workSheet in excelapp.Workbooks.Open(FileName).Sheets)
+                {
+                    archivo = "Select * from [" + workSheet.Name + "$]";
+                    SheetName = workSheet.Name;
+                }
+            }
+            finally
+            {
+                excelapp.Workbooks.Close();
+                excelapp.Quit();
             }
             connectionString = @"provider=Microsoft.ACE.OLEDB.12.0;Data Source='" + FileName + @"';Extended Properties=Excel 12.0;";
             //Desde C# conectar con hoja de calculo nueva
@@ -777,6 +785,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
             {
                 MessageBox.Show("Error, Verificar el archivo o el nombre de la hoja", ex.Message);
             }
+            finally
+            {
+                if (theConnection != null)
+                    theConnection.Close();
+            }
 
             return TheConnectionDataset;
         }
@@ -789,12 +802,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
         public DataTable ConvertToDataTable(string path)
         {
             DataTable dt = null;
+            dynamic excelApp = null;
             try
             {
                 int i = 1;
                 dt = new DataTable();
                 DataRow row;
-                dynamic excelApp = Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046")));
+                excelApp = Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046")));
                 dynamic excelWorkBook = excelApp.Workbooks.Open(path, 0, true, 5, "", "", true, Excel.XlPlatform.xlWindows, "\t", false, false, 0, true, 1, 0);
                 Excel.Worksheet excelWorkSheet = (Excel.Worksheet)excelWorkBook.ActiveSheet;
 
@@ -826,6 +840,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
             }
             catch (Exception ex)
             {
+            }
+            finally
+            {
+                if (excelApp != null)
+                {
+                    excelApp.Workbooks.Close();
+                    excelApp.Quit();
+                }
             }
 
             return dt;
