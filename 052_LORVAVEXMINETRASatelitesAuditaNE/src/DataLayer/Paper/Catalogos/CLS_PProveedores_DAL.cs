@@ -310,9 +310,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper.Catalogos
                 {
                     // Soft delete: negating NUM_DOC hides the row from every reader that filters
                     // on num_doc > 0, so a second Delete with the same id matches nothing. The
-                    // returned value comes from ExecuteScalar on an UPDATE, which yields no result
-                    // set.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};",
+                    // returned value is the number of rows updated, read through SELECT @@ROWCOUNT.
+                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1}; SELECT @@ROWCOUNT;",
                         HeaderTableName, id), ConnectionString));
                 }
                 return Int32.MinValue;
@@ -340,9 +339,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper.Catalogos
                 {
                     // Each quoted value has its single quotes doubled by EscapeSql before it is
                     // embedded in the literal. The table name is not escaped. ExecuteScalar
-                    // returns the first column of the first matching row, and that value is passed
-                    // to Convert.ToInt32.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("SELECT * FROM {0} WHERE RFCProveedor='{1}' AND NombreVendor='{2}' and NumerodeProveedor='{3}';",
+                    // returns the number of matching rows that are not soft-deleted, and that
+                    // value is passed to Convert.ToInt32.
+                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("SELECT COUNT(*) FROM {0} WHERE num_doc>0 AND TaxNumber1='{1}' AND Name='{2}' and Vendor='{3}';",
                         HeaderTableName, EscapeSql(RFC), EscapeSql(NombreProveedor), EscapeSql(NumeroProveedor)), ConnectionString));
                 }
                 return Int32.MinValue;
@@ -382,9 +381,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper.Catalogos
                 if (!string.IsNullOrEmpty(HeaderTableName))
                 {
                     // Keeps only suppliers whose trimmed TaxNumber1 is 12 or 13 characters long,
-                    // for example 12 characters passes and 11 or 14 does not. This query does not
-                    // filter on num_doc, so soft-deleted rows can also match.
-                    dataTable = SqlHelper.ExecuteDatatable(string.Format("select NUM_DOC from {0} where (Len(rtrim(Ltrim(TaxNumber1)))>=12 and Len(rtrim(Ltrim(TaxNumber1)))<=13) and Vendor='{1}';", HeaderTableName, EscapeSql(NumeroProveedor)), ConnectionString);
+                    // for example 12 characters passes and 11 or 14 does not. num_doc > 0 keeps
+                    // soft-deleted rows from matching.
+                    dataTable = SqlHelper.ExecuteDatatable(string.Format("select NUM_DOC from {0} where num_doc>0 and (Len(rtrim(Ltrim(TaxNumber1)))>=12 and Len(rtrim(Ltrim(TaxNumber1)))<=13) and Vendor='{1}';", HeaderTableName, EscapeSql(NumeroProveedor)), ConnectionString);
                 }
                 return dataTable;
             }
@@ -403,10 +402,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper.Catalogos
                 HeaderTableName = book.GetHeaderTableName(BookName);
                 if (!string.IsNullOrEmpty(HeaderTableName))
                 {
-                    // The lookup list uses the same 12 to 13 character rule on TaxNumber1 but does
-                    // not exclude soft-deleted rows. The column aliases RFC, NumeroProveedor and
+                    // The lookup list uses the same 12 to 13 character rule on TaxNumber1 and
+                    // excludes soft-deleted rows. The column aliases RFC, NumeroProveedor and
                     // Proveedor are the names callers see.
-                    dataTable = SqlHelper.ExecuteDatatable(string.Format("select TaxNumber1 as [RFC], Vendor as [NumeroProveedor],Name as [Proveedor] from {0} where (Len(rtrim(Ltrim(TaxNumber1)))>=12 and Len(rtrim(Ltrim(TaxNumber1)))<=13);", HeaderTableName), ConnectionString);
+                    dataTable = SqlHelper.ExecuteDatatable(string.Format("select TaxNumber1 as [RFC], Vendor as [NumeroProveedor],Name as [Proveedor] from {0} where num_doc>0 and (Len(rtrim(Ltrim(TaxNumber1)))>=12 and Len(rtrim(Ltrim(TaxNumber1)))<=13);", HeaderTableName), ConnectionString);
                 }
                 return dataTable;
             }
