@@ -55,7 +55,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 // NUM_DOC is an int, so formatting it into the text can only produce digits and a
                 // sign.
                 DataTable dtable =
-                SqlHelper.ExecuteDatatable(string.Format("select * from {0} where NUM_DOC = {1} ;", this.HeaderTableName, num_doc), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
+                SqlHelper.ExecuteDatatable(string.Format("select * from {0} where NUM_DOC = {1} ;", this.HeaderTableName, num_doc), this.ConnectionString);
 
                 if (dtable != null && dtable.Rows.Count > 0)
                 {
@@ -80,7 +80,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                 // Several runs can share a SessionId. Ordering by num_doc descending and taking
                 // one row returns the most recently inserted run of that session.
                 DataTable dtable =
-                SqlHelper.ExecuteDatatable(string.Format("select top 1 * from {0} where {1}={2} order by num_doc desc;", this.HeaderTableName, "SessionId", SessionId), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
+                SqlHelper.ExecuteDatatable(string.Format("select top 1 * from {0} where {1}={2} order by num_doc desc;", this.HeaderTableName, "SessionId", SessionId), this.ConnectionString);
 
                 if (dtable != null && dtable.Rows.Count > 0)
                 {
