@@ -725,6 +725,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 if (aux)
                 {
                     _fecha = new DateTime(anioinicio - 1, 10, 1);
+                    for (int j = 10; j <= 12; j++)
+                        _numberOfDays += DateTime.DaysInMonth(anioinicio - 1, j);
                 }
                 else
                 {
@@ -896,9 +898,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception error)
             {
-                // The message is passed to string.Format as a format string. Braces inside it
-                // raise FormatException here instead of rethrowing the original text.
-                throw new Exception(string.Format(error.Message));
+                // The original message text is rethrown as it stands.
+                throw new Exception(error.Message);
             }
 
         }
@@ -1026,7 +1027,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception error)
             {
-                throw new Exception(string.Format(error.Message));
+                throw new Exception(error.Message);
             }
         }
 
@@ -1137,7 +1138,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception error)
             {
-                throw new Exception(string.Format(error.Message));
+                throw new Exception(error.Message);
             }
         }
 
