@@ -211,22 +211,28 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
                     }
                 }
                 
-                string data = this.Serialize(encoding);
-
-                stream = new StreamWriter(fileName, false, System.Text.Encoding.UTF8);
-                stream.WriteLine(data);
-                stream.Close();
-                if (this.ServerConfig != null)
+                try
                 {
-                    foreach (var oConfig in this.ServerConfig)
+                    string data = this.Serialize(encoding);
+
+                    stream = new StreamWriter(fileName, false, encoding);
+                    stream.WriteLine(data);
+                    stream.Close();
+                }
+                finally
+                {
+                    if (this.ServerConfig != null)
                     {
-                        if (oConfig != null)
+                        foreach (var oConfig in this.ServerConfig)
                         {
-                            oConfig.Server = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.Server);
-                            oConfig.UserName = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.UserName);
-                            oConfig.Password = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.Password);
-                            oConfig.DataBaseName = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.DataBaseName);
-                            oConfig.TableName = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.TableName);
+                            if (oConfig != null)
+                            {
+                                oConfig.Server = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.Server);
+                                oConfig.UserName = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.UserName);
+                                oConfig.Password = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.Password);
+                                oConfig.DataBaseName = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.DataBaseName);
+                                oConfig.TableName = LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.Decrypt(oConfig.TableName);
+                            }
                         }
                     }
                 }
