@@ -338,8 +338,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
                     //Guardar archivo PFX
                     {
                         // With a ProyectId the file goes under that project's folder, but
-                        // ReadFromDisk and DeleteFromDisk always use the default folder, so that
-                        // file is not found or deleted by them.
+                        // ReadFromDisk always uses the default folder, so that file is not found
+                        // by it; DeleteFromDisk also removes the path saved in PfxFilePath.
                         PfxPath = GetPfxFilePath(ProyectId);
                         using (var OutputPFX = new System.IO.FileStream(PfxPath, System.IO.FileMode.Create, System.IO.FileAccess.Write))
                         {
@@ -435,6 +435,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
                     if (!string.IsNullOrWhiteSpace(path)) { System.IO.File.Delete(path); }
                 }
                 catch { }
+                try { if (!string.IsNullOrWhiteSpace(this.PfxFilePath)) { System.IO.File.Delete(this.PfxFilePath); } } catch { }
 
                 //Resetear rutas
                 this.PfxFilePath = string.Empty;
