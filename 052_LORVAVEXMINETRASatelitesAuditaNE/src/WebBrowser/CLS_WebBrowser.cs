@@ -10,6 +10,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
     {
         #region Atributos
         protected System.Windows.Forms.WebBrowser HideWebBrowser;
+        private readonly bool OwnsWebBrowser;
         /// <summary>
         /// Evento que finaliza el flujo del proceso
         /// </summary>
@@ -67,6 +68,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
             ErrorMessage = string.Empty;
             WaitForFinish = true;
             HideWebBrowser = new System.Windows.Forms.WebBrowser();
+            OwnsWebBrowser = true;
             // Script errors from the portal pages are hidden so that no dialog blocks the browser.
             HideWebBrowser.ScriptErrorsSuppressed = true;
             HideWebBrowser.DocumentCompleted += SATWebBrowser_DocumentCompleted;
@@ -80,8 +82,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
         {
             ErrorMessage = string.Empty;
             WaitForFinish = true;
-            // With an external control the handler is added again for each instance built on it,
-            // and ProcessFinished later disposes the caller's control.
+            // With an external control the handler is added for each instance built on it and
+            // removed by ProcessFinished, which does not dispose the caller's control.
             HideWebBrowser = webBrowser;
             HideWebBrowser.ScriptErrorsSuppressed = true;
             HideWebBrowser.DocumentCompleted += SATWebBrowser_DocumentCompleted;
@@ -107,9 +109,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
             IsFinished = true;
             if(OnFinished != null)
                 OnFinished(this, new EventArgs());
-            // After this the browser, Document and Cookies are unusable; calling ProcessFinished a
-            // second time disposes again.
-            HideWebBrowser.Dispose();
+            // When the browser was created here, after this the browser, Document and Cookies are
+            // unusable; calling ProcessFinished a second time disposes again.
+            if (OwnsWebBrowser)
+                HideWebBrowser.Dispose();
+            else
+                HideWebBrowser.DocumentCompleted -= SATWebBrowser_DocumentCompleted;
         }
         /// <summary>
         /// Termina el proceso con un error
