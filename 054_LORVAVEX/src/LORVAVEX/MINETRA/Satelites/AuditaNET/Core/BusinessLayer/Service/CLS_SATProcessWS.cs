@@ -62,8 +62,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     finally
                     {
                         // A new client is built on every attempt. It is closed here only when it
-                        // is in the Opened state, and one left in any other state is not closed.
+                        // is in the Opened state, and one left in any other state is aborted.
                         if (Client != null && Client.State == CommunicationState.Opened) Client.Close();
+                        else if (Client != null) Client.Abort();
                     }
                 }
 
