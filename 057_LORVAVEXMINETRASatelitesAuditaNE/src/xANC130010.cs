@@ -128,17 +128,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
         private void xANC130010_Load(object sender, EventArgs e)
         {
             splash = new CTRL_LoadingSplash(this);
-            // SyncVisoresProcess is still null at this point, because GetProcess() only assigns it
-            // further down in this handler, so the business object receives no process info.
+            // Each form load creates a new process id, so every opening of the window is treated
+            // as a separate sync run.
+            SyncVisoresProcess = GetProcess();
             RPTVisorBAL = new CLS_RPTVisor_BAL(SyncVisoresProcess, "");
             RPTVisorBAL.OnCallback += General_OnCallback;
             FormNameBarStaticItem.Caption = Name;
 
             LoadEjercicios();
-
-            // Each form load creates a new process id, so every opening of the window is treated
-            // as a separate sync run.
-            SyncVisoresProcess = GetProcess();
         }
 
         private void SyncVisoresButton_Click(object sender, EventArgs e)
