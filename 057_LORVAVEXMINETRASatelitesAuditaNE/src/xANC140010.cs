@@ -228,16 +228,20 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
 
             // The credential sign-in page opens first. Clicking buttonFiel switches it to the
             // e-signature sign-in page.
-            if (WebViewEdge.Source.AbsoluteUri.Contains("loginda.siat.sat.gob.mx/nidp/wsfed"))
+            Uri source = WebViewEdge.Source;
+            bool onLoginHost = string.Equals(source.Host, "loginda.siat.sat.gob.mx", StringComparison.OrdinalIgnoreCase);
+            if (onLoginHost && source.AbsolutePath.StartsWith("/nidp/wsfed", StringComparison.Ordinal))
             {
                 System.Threading.Thread.Sleep(100);
                 this.WebViewEdge.CoreWebView2.ExecuteScriptAsync("window.document.getElementById('buttonFiel').click()");
                 System.Threading.Thread.Sleep(600);
             }
-            // This matches any address under this prefix, including the e-signature sign-in page
-            // reached by the click above. In that case the splash is shown while the form is
-            // filled, then hidden.
-            if (WebViewEdge.Source.AbsoluteUri.Contains("https://loginda.siat.sat.gob.mx/nidp/app"))
+            // This matches any address under this prefix on the sign-in host except the sign-out
+            // page, including the e-signature sign-in page reached by the click above. In that
+            // case the splash is shown while the form is filled, then hidden.
+            if (onLoginHost && source.Scheme == Uri.UriSchemeHttps
+                && source.AbsolutePath.StartsWith("/nidp/app", StringComparison.Ordinal)
+                && !source.AbsolutePath.StartsWith("/nidp/app/plogout", StringComparison.Ordinal))
             {
                 this.CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
@@ -245,13 +249,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                     MssgGral = "Por favor espere...",
                     StepCustom = "SHOWLOADING",
                 });
-                this.IsLoggin();
+                bool loggedIn = this.IsLoggin();
                 System.Threading.Thread.Sleep(300);
 
                 this.CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
                     StepCustom = "HIDELOADING",
                 });
+                if (!loggedIn)
+                {
+                    MessageBox.Show("No se pudo cargar la e.firma almacenada. No se inició sesión.", this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                }
             }
          }
 
@@ -280,7 +288,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                 MssgGral = "Por favor espere...",
                 StepCustom = "SHOWLOADING",
             });
-            this.WebViewEdge.CoreWebView2.Navigate(Links.LogOut);
+            this.WebViewEdge.CoreWebView2?.Navigate(Links.LogOut);
             System.Threading.Thread.Sleep(5000);
         }
 
@@ -296,7 +304,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                 MssgGral = "Por favor espere...",
                 StepCustom = "SHOWLOADING",
             });
-            this.WebViewEdge.CoreWebView2.Navigate(Links.LogOut);
+            this.WebViewEdge.CoreWebView2?.Navigate(Links.LogOut);
             System.Threading.Thread.Sleep(5000);
         }
     }
