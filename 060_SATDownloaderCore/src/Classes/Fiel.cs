@@ -43,10 +43,10 @@ namespace SATDownloaderCore.Classes
 
         private void DownloadCer(string path)
         {
-            // The variables are assigned from every row of Aud_FielTemporal, so they end up
-            // holding whichever row SQL Server reads last, which may not be the row the password
+            // The variables are assigned from the row of Aud_FielTemporal with the highest
+            // positive NUM_DOC, the same row the password
             // came from.
-            var query = "DECLARE @num_doc as int; DECLARE @cve_bloq as int; select @cve_bloq = CVE_BLOQ, @num_doc = NUM_DOC from Aud_FielTemporal; select FileData from dbFilesUploaded where Cve_Bloq = @cve_bloq and Enc_Det = @num_doc and Campo = 'RutaCertificado'";
+            var query = "DECLARE @num_doc as int; DECLARE @cve_bloq as int; select TOP 1 @cve_bloq = CVE_BLOQ, @num_doc = NUM_DOC from Aud_FielTemporal WHERE NUM_DOC > 0 order by NUM_DOC desc; select FileData from dbFilesUploaded where Cve_Bloq = @cve_bloq and Enc_Det = @num_doc and Campo = 'RutaCertificado'";
             // A null or DBNull result fails the byte[] cast or the write.
             var value = (byte[])_sqlFunctions.ExecuteScalarOnProject(query);
             var cerPath = path + $@"\{_cerFileName}";
@@ -56,7 +56,7 @@ namespace SATDownloaderCore.Classes
 
         private void DownloadKey(string path)
         {
-            var query = "DECLARE @num_doc as int; DECLARE @cve_bloq as int; select @cve_bloq = CVE_BLOQ, @num_doc = NUM_DOC from Aud_FielTemporal; select FileData from dbFilesUploaded where Cve_Bloq = @cve_bloq and Enc_Det = @num_doc and Campo = 'RutaKey'";
+            var query = "DECLARE @num_doc as int; DECLARE @cve_bloq as int; select TOP 1 @cve_bloq = CVE_BLOQ, @num_doc = NUM_DOC from Aud_FielTemporal WHERE NUM_DOC > 0 order by NUM_DOC desc; select FileData from dbFilesUploaded where Cve_Bloq = @cve_bloq and Enc_Det = @num_doc and Campo = 'RutaKey'";
             var value = (byte[])_sqlFunctions.ExecuteScalarOnProject(query);
             var keyPath = path + $@"\{_keyFileName}";
             if (File.Exists(keyPath)) File.Delete(keyPath);
