@@ -111,10 +111,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             {
                 try
                 {
-                    // The file is written under its bare name, so it lands in the process working
-                    // directory, while the read below uses the base-directory path; the two agree
-                    // only when those directories match.
-                    myWebClient.DownloadFile(ExcelURLFileName, Path.GetFileName(ExcelFileName));
+                    // The file is written to the same base-directory path that the read below uses.
+                    myWebClient.DownloadFile(ExcelURLFileName, ExcelFileName);
                     Applyfromlocaldata = true;
                 }
                 catch (Exception) { }
@@ -124,7 +122,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             // any reason, including an empty or unreachable base URL.
             if (!Applyfromlocaldata)
             {
-                CLS_FileAccess.WriteFile(Path.GetFileName(ExcelFileName), Resources.Estatus_Default);
+                CLS_FileAccess.WriteFile(ExcelFileName, Resources.Estatus_Default);
             }
 
 
