@@ -219,11 +219,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 }
 
                 // Only the unfinished subset can have been moved to Finalizado in the loop above,
-                // so this is true only when every CFDI request was in an unfinished state at the
-                // start and all of them closed in this pass. If none were unfinished, the result
+                // so this is true when every CFDI request is Finalizado, whether it was already
+                // finished at the start or closed in this pass. If none were unfinished, the result
                 // is false.
                 if (solicitudes.Any() && unfinishedSolicitudes.Any())
-                    return solicitudes.Count == unfinishedSolicitudes.Count(x => x.EstatusAuditaNET == SolicitudSAT.Status.Finalizado);
+                    return solicitudes.Count == solicitudes.Count(x => x.EstatusAuditaNET == SolicitudSAT.Status.Finalizado);
 
                 return false;
             }
