@@ -124,6 +124,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 if (companyRequest == null && projectRequest == null)
                     return;
 
+                // A copy missing from one database stands in for the found one in memory, but is
+                // saved only to the database that holds it.
+                bool saveCompanyRequest = companyRequest != null;
+                bool saveProjectRequest = projectRequest != null;
+                companyRequest = companyRequest ?? projectRequest;
+                projectRequest = projectRequest ?? companyRequest;
+
                 SaveLog(companyRequest, SATProcessCore.EntityObjects.Enums.DownloadCenter.eLogType.Information, "Procesando Solicitud", $"La solicitud de {userRequest.TipoComprobante} se ha iniciado [Web Service]", true);
 
                 // The RFC comes from the first company of the scheduled document.
@@ -236,10 +243,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                     projectRequest.EstatusSolicitud = CLS_SolicitudUsuario_Info.Estatus_Solicitud.Procesando;
                 }
 
-                // Both copies are saved in every branch, including after a failed download, so the
-                // central and project databases keep the same status and message.
-                projectSettings.CentralSolicitudUsuario_BAL.Save(companyRequest);
-                projectSettings.ProjectSolicitudUsuario_BAL.Save(projectRequest);
+                // Each existing copy is saved in every branch, including after a failed download, so
+                // the central and project databases keep the same status and message.
+                if (saveCompanyRequest)
+                    projectSettings.CentralSolicitudUsuario_BAL.Save(companyRequest);
+                if (saveProjectRequest)
+                    projectSettings.ProjectSolicitudUsuario_BAL.Save(projectRequest);
 
                 // Runs only when the userRequest passed in is scheduled and Completado. The
                 // statuses just set on the company and project copies are not what this checks.
@@ -301,7 +310,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             }
             public int GetHashCode(CLS_SolicitudUsuario_Info obj)
             {
-                return obj.IdInterno.GetHashCode();
+                return obj.IdInterno.ToLower().GetHashCode();
             }
         }
 
