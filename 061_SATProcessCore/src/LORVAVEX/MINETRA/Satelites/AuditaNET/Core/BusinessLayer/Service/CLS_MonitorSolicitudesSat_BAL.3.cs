@@ -330,10 +330,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             }
             catch (Exception ex)
             {
-                // The exception handler uses Solicitud_BAL itself, so a failure here is not caught
-                // and escapes the task. That surfaces through WaitAll in
-                // CheckingDescargaMetadatos.
-                List<CLS_SolicitudInfo> lstSolicitudSAT = Solicitud_BAL.GetSolicitudesSATByIdUsuario(SolicitudUsuario.IdInterno);
+                // Solicitud_BAL may be the missing handler that threw above; it then counts as no
+                // SAT requests, so the request is stopped.
+                List<CLS_SolicitudInfo> lstSolicitudSAT = Solicitud_BAL?.GetSolicitudesSATByIdUsuario(SolicitudUsuario.IdInterno);
                 int num = lstSolicitudSAT?.Count ?? 0;
                 // The request is stopped only when no SAT requests were created yet, or when it is
                 // a check. If SAT requests already exist, it keeps its current status.
@@ -354,11 +353,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         ProjectSolicitudUsuario_BAL.SaveSolicitudUsuarioAsync(SolicitudUsuarioInfo);
                         SATProcessCore.Global.Funciones.Log("Metadatos fallo, save. Solicitud usuario detenido", "Solicitud_" + SolicitudUsuario.IdInterno);
                     }
-                    // This throws if the project record is missing, because SolicitudUsuarioInfo
-                    // is dereferenced after the null check above.
-                    SaveLog(SolicitudUsuarioInfo, SATProcessCore.EntityObjects.Enums.DownloadCenter.eLogType.Error
+                    // The stop log is saved only when the project record exists.
+                    if (SolicitudUsuarioInfo != null)
+                        SaveLog(SolicitudUsuarioInfo, SATProcessCore.EntityObjects.Enums.DownloadCenter.eLogType.Error
                             , "Deteniendo Solicitud", string.Format("La solicitud de {0} se ha detenido {1}", SolicitudUsuarioInfo.TipoComprobante, MetodoDescarga), false);
-                    SATProcessCore.Global.Funciones.Log(string.Format("Id: {0} | {1} | ProjectId: {2}", SolicitudUsuarioInfo.Id, SolicitudUsuarioInfo.IdInterno, ProjectId), "ErroresMetadatos");
+                    SATProcessCore.Global.Funciones.Log(string.Format("Id: {0} | {1} | ProjectId: {2}", SolicitudUsuario.Id, SolicitudUsuario.IdInterno, ProjectId), "ErroresMetadatos");
                 }
 
                 Funciones.Log("DescargarMetadatos: " + ex.Message);
