@@ -142,7 +142,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         List<CLS_SolicitudInfo> lstSolicitudesSAT = solicitudSat_BAL.GetSolicitudesSATByIdInterno(su.IdInterno)?.FindAll(p);
                         // With no countable SAT requests only the new percentage is stored; status
                         // is left for a later pass.
-                        if (!lstSolicitudesSAT.Any())
+                        if (lstSolicitudesSAT == null || !lstSolicitudesSAT.Any())
                         {
                             bal.Save(solicitudUsuarioCentral);
                             projectSolicitudUsuario_BAL.Save(su);
@@ -251,9 +251,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                     SATProcessCore.Global.Funciones.Log(string.Format("CFDI FALTANTES: {0}", missingInvoices), "Porcentaje_Descarga");
                                 }
                             }
-                            catch
+                            catch (Exception exVerification)
                             {
-
+                                SATProcessCore.Global.Funciones.Log(string.Format("Error: {0} | Solicitud: {1}", exVerification.Message, su.Id), "ErroresPorcentaje");
+                                bal.Save(solicitudUsuarioCentral);
+                                projectSolicitudUsuario_BAL.Save(su);
+                                continue;
                             }
 
                             // If validation created new SAT requests the counts differ and the
