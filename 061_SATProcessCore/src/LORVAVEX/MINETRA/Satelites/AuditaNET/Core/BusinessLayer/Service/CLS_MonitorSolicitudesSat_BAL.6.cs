@@ -323,9 +323,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                 CLS_ResultadoProceso_Info.CLS_FieldRelation_Info fieldRelation = new CLS_ResultadoProceso_Info.CLS_FieldRelation_Info();
                                 fieldRelation.DetData0 = project.Name.Trim();
                                 fieldRelation.DetData2 = descriptionExceptionInfo.Description;
-                                // This uses a 12-hour clock without an AM/PM marker, so a morning
-                                // time and an evening time format the same.
-                                fieldRelation.DetData3 = DateTime.Now.ToString("dd-MM-yyyy hh:mm:ss");
+                                // This uses a 24-hour clock, so a morning time and an evening
+                                // time format differently.
+                                fieldRelation.DetData3 = DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss");
                                 fieldRelation.DetData4 = ex.Message;
 
                                 CLS_DocumentType_Info documentTypeInfo = documentTypeBal.GetEntityObjectByDocumentKey(SchedulingDocument.DocumentKey);
