@@ -34,6 +34,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // come from the stored rows and not from the snapshot lists. A row that is missing
                 // from the project store gives null here.
                 CLS_SolicitudUsuario_Info projectRequest = project.ProjectSolicitudUsuario_BAL.GetEntityObjectByIdInterno(centralRequest.IdInterno);
+                if (projectRequest == null)
+                {
+                    continue;
+                }
                 // The snapshot entries are looked up case-insensitively so they can be marked
                 // Completado too. That keeps the later Except in the second pass from picking up a
                 // request that was already completed in this pass.
@@ -173,6 +177,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // The central row is read by the project's IdInterno. A request that is missing
                 // from the central store gives null here.
                 CLS_SolicitudUsuario_Info centralRequest = project.CentralSolicitudUsuario_BAL.GetEntityObjectByIdInterno(projectRequest.IdInterno);
+                if (centralRequest == null)
+                {
+                    continue;
+                }
                 CLS_SolicitudUsuario_Info projectRequestFound = projectUserRequest.Find(x => x.IdInterno.Equals(projectRequest.IdInterno, StringComparison.OrdinalIgnoreCase));
                 CLS_SolicitudUsuario_Info completeProjectRequest = project.ProjectSolicitudUsuario_BAL.GetEntityObjectByIdInterno(projectRequest.IdInterno);
                 CLS_SolicitudUsuario_Info centralRequestFound = centralUserRequest.Find(x => x.IdInterno.Equals(projectRequest.IdInterno, StringComparison.OrdinalIgnoreCase));
