@@ -134,7 +134,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                 // and the rescheduled document does not already list this company,
                                 // so the same company is not rescheduled twice across monitor
                                 // passes.
-                                if ((statusRescheduled + statusCompleted == total) && DocumentReschedule != null && DocumentReschedule.Companies?.Find(x => x.CompanyId == currentCompany.CompanyId) == null)
+                                if ((statusRescheduled + statusCompleted == total) && (DocumentReschedule == null || DocumentReschedule.Companies?.Find(x => x.CompanyId == currentCompany.CompanyId) == null))
                                 {
                                     foreach (var item in currentRequest.FindAll(x => x.EstatusSolicitud == CLS_SolicitudUsuario_Info.Estatus_Solicitud.Reagendada))
                                         RescheduleUserRequest(item, false, "");
