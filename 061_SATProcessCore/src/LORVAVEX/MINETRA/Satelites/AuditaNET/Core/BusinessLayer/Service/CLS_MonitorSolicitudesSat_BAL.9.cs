@@ -472,11 +472,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             // nothing was completed here and the result is false.
             if (userRequests.Any() && userRequestsDivided.Any())
             {
-                // Counts only finished requests from the divided subset, so it is true only when
-                // every CFDI request was one of the listed statuses and now has zero missing
-                // UUIDs. A request that was already Finalizado before this call is not counted, so
-                // one already-finished request plus one newly finished gives 2 == 1, false.
-                return userRequests.Count == userRequestsDivided.Count(x => x.EstatusAuditaNET == SATProcessCore.EntityObjects.Enums.SolicitudSAT.Status.Finalizado);
+                // Counts finished requests over all CFDI requests, so requests already Finalizado
+                // before this call count together with the ones finished here.
+                return userRequests.Count == userRequests.Count(x => x.EstatusAuditaNET == SATProcessCore.EntityObjects.Enums.SolicitudSAT.Status.Finalizado);
             }
 
             return false;
