@@ -90,7 +90,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             {
                 CLS_ServerZeroClient.Client_Info ClientInfo = CLS_Json.DeserializeObject(Data, typeof(CLS_ServerZeroClient.Client_Info)) as CLS_ServerZeroClient.Client_Info;
 
-                Funciones.Log("REGISTRO APPLICACION : " + ClientInfo.Id + " | " + ClientInfo.Alias + " - " + ClientInfo.Name);
+                Funciones.Log("REGISTRO APPLICACION : " + ClientInfo?.Id + " | " + ClientInfo?.Alias + " - " + ClientInfo?.Name);
 
                 if (ConnClientInfo != null && ClientInfo != null)
                 {
@@ -394,6 +394,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                     // Add the client to the connected clients list
                     ConnectedClientBal.ClientAdd(Client);
+                }
+                else
+                {
+                    Client.ClientSocket.Close();
                 }
             }
             catch (Exception ex)
