@@ -1160,9 +1160,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     return dataTable;
                 }
             }
-            catch (Exception)
+            catch (Exception EX)
             {
-                return dataTable;
+                throw new Exception("GetUserRequestByDates: " + EX.Message, EX);
             }
         }
 
@@ -1198,9 +1198,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     return results;
                 }
             }
-            catch (Exception)
+            catch (Exception EX)
             {
-                return results;
+                throw new Exception("GetAllUserRequest: " + EX.Message, EX);
             }
         }
 
@@ -1238,9 +1238,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     return results;
                 }
             }
-            catch (Exception)
+            catch (Exception EX)
             {
-                return results;
+                throw new Exception("GetAllUserRequestWithoutCompleted: " + EX.Message, EX);
             }
         }
 
@@ -1465,9 +1465,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     return dt.Rows.Count > 0 ? GetEntityObject(dt.Rows[0]) : null;
                 }
             }
-            catch (Exception)
+            catch (Exception EX)
             {
-                return null;
+                throw new Exception("GetUserRequestsByFilter: " + EX.Message, EX);
             }
         }
 
