@@ -29,8 +29,8 @@ namespace SATProcessCore.BusinessLayer
             try
             {
                 // Each field is followed by "|", so a full row splits into 16 pieces and the last
-                // one is empty. A "|" or a line break inside Message or Description shifts or
-                // splits the row when it is read back.
+                // one is empty. A "|" or a line break inside Message or Description is written
+                // as a space, so the row keeps its columns when it is read back.
                 var row = new StringBuilder();
                 row.AppendFormat("{0}|", BitacoraInfo.ScheduledTaskKey);
                 row.AppendFormat("{0}|", BitacoraInfo.TaskKey);
@@ -38,12 +38,12 @@ namespace SATProcessCore.BusinessLayer
                 row.AppendFormat("{0}|", BitacoraInfo.IdInterno);
                 row.AppendFormat("{0}|", BitacoraInfo.IdProject);
                 row.AppendFormat("{0}|", BitacoraInfo.ProyectName);
-                row.AppendFormat("{0}|", BitacoraInfo.Description);
+                row.AppendFormat("{0}|", CleanField(BitacoraInfo.Description));
                 row.AppendFormat("{0}|", BitacoraInfo.Periodicity);
                 row.AppendFormat("{0}|", BitacoraInfo.ExecutionDate.ToString("yyyy-MM-dd HH:mm:ss"));
                 row.AppendFormat("{0}|", BitacoraInfo.Status);
                 row.AppendFormat("{0}|", BitacoraInfo.Success);
-                row.AppendFormat("{0}|", BitacoraInfo.Message);
+                row.AppendFormat("{0}|", CleanField(BitacoraInfo.Message));
                 row.AppendFormat("{0}|", BitacoraInfo.ExecutionKey);
                 row.AppendFormat("{0}|", BitacoraInfo.AttemptNumber);
                 row.AppendFormat("{0}|", BitacoraInfo.StatusId);
@@ -62,6 +62,11 @@ namespace SATProcessCore.BusinessLayer
 
                 throw new Exception(string.Format("Save: {0}", ex.Message));
             }
+        }
+
+        private static string CleanField(string value)
+        {
+            return value == null ? null : value.Replace("|", " ").Replace("\r", " ").Replace("\n", " ");
         }
 
         /// <summary>
