@@ -42,7 +42,7 @@ namespace SATProcessCore.BusinessLayer
 
         public CLS_CuadresGlobales_BAL(string ConnectionString = "")
         {
-            ConnectionString = string.IsNullOrWhiteSpace(ConnectionString) ? CONFIG.SystemConnectionString : ConnectionString;
+            this.ConnectionString = ConnectionString = string.IsNullOrWhiteSpace(ConnectionString) ? CONFIG.SystemConnectionString : ConnectionString;
             ProjectName = CONFIG.ProjectName;
             MaestraDAL = new CLS_MAESTRA() { ConnectionString = ConnectionString };
             permission = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance();
@@ -476,12 +476,14 @@ namespace SATProcessCore.BusinessLayer
                 var GMaestraSAT = MaestraDAL.GetHeaderTableName("gMaestraSAT");
                 var GMetadatosSAT = MaestraDAL.GetHeaderTableName("gMetadatosSAT");
                 var Meses = MaestraDAL.GetHeaderTableName("Meses");
+                var CFDIDiario = MaestraDAL.GetHeaderTableName("SAT_CFDI_Diario");
                 // @ANIO is deliberately left in the SQL here. It is filled at run time by the year
                 // question defined below.
                 string SQLMetadatosVSCFDI = Resources.usp_RPT_MetadatosVSCFDI.ToString();
                 SQLMetadatosVSCFDI = SQLMetadatosVSCFDI.Replace("@GMAESTRASAT", GMaestraSAT);
                 SQLMetadatosVSCFDI = SQLMetadatosVSCFDI.Replace("@GMETADATOS", GMetadatosSAT);
                 SQLMetadatosVSCFDI = SQLMetadatosVSCFDI.Replace("@MESES", Meses);
+                SQLMetadatosVSCFDI = SQLMetadatosVSCFDI.Replace("@CFDIDIARIO", CFDIDiario);
                 SQLMetadatosVSCFDI = SQLMetadatosVSCFDI.Replace("@PROYECTO", $"'{ProjectName?.Replace("'", "''")}'");
 
                 reportInfo.Name = MetadatosVSCFDIReport;
