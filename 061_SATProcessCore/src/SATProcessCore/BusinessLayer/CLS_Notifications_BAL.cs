@@ -40,8 +40,8 @@ namespace SATProcessCore.BusinessLayer
         /// <summary>
         /// Only the support address registered under the "Soporte Lorvavex" alias is used as a
         /// starting recipient, and only if it passes the address check. Otherwise the list stays
-        /// null, and SendNotification returns early on a null list, so no notification mail goes
-        /// out for this run. Configured receivers are always added here.
+        /// null, and only the configured receivers get the notification mail for this run.
+        /// Configured receivers are always added here.
         /// </summary>
         public void EndProcess(CLS_StartProcess_Info start_info, CLS_ResultadoProceso_Info result_info, bool SendEmailToSupport)
         {
@@ -165,18 +165,19 @@ namespace SATProcessCore.BusinessLayer
         }
 
         /// <summary>
-        /// Sends every notification configured for the execution key. The same Emails list is used
-        /// for all of them, so receivers added for one notification are still there for the ones
-        /// after it. Errors while building or sending one mail are ignored so the next notification
+        /// Sends every notification configured for the execution key. Each notification starts from
+        /// a copy of the Emails list, so receivers added for one notification are not kept for the
+        /// ones after it. Errors while building or sending one mail are ignored so the next notification
         /// can still be tried.
         /// </summary>
         public void SendNotification(string ExecutionKey, List<string> Emails, List<string> AttachFileList, bool AddReceivers)
         {
             try
             {
-                // A null list ends the method before anything is read. An empty list continues,
-                // because configured receivers may still be added to it.
-                if (Emails == null)
+                // A null list ends the method before anything is read, unless configured receivers
+                // are to be added. An empty list continues, because configured receivers may still
+                // be added to it.
+                if (Emails == null && !AddReceivers)
                 {
                     return;
                 }
@@ -190,10 +191,12 @@ namespace SATProcessCore.BusinessLayer
 
                 // The data set holds a "Notificaciones" table with one row per notification and a
                 // "Destinatarios" table with receivers linked by NotificationCode.
+                List<string> baseEmails = Emails;
                 IEnumerator Enum1 = dsNotifications.Tables["Notificaciones"].Rows.GetEnumerator();
                 while (Enum1.MoveNext())
                 {
                     DataRow dr1 = (DataRow)Enum1.Current;
+                    Emails = baseEmails == null ? null : new List<string>(baseEmails);
                     CLS_Notificacion_Info Notificacion_Info = new CLS_Notificacion_BAL().GetEntityHeader(dr1);
                     CLS_EmailTemplateInfo EmailTemplateInfo = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_EmailTemplate().GetEmailTemplate(Notificacion_Info.EmailTemplateName);
 
@@ -242,9 +245,9 @@ namespace SATProcessCore.BusinessLayer
                     {
                         if (EmailTemplateInfo == null)
                         {
-                            // A missing template ends the whole method here, not just this
-                            // notification, so the notifications after it are not processed.
-                            return;
+                            // A missing template skips only this notification; the
+                            // notifications after it are still processed.
+                            continue;
                         }
 
                         try
@@ -1086,7 +1089,8 @@ namespace SATProcessCore.BusinessLayer
                             }
                             if (!addStyleFirstColumn)
                             {
-                                style_td_col.Insert((style_td_col.Length - 1), "border-left:none;", 1).ToString();
+                                AddBorderLeftNone(style_td_col);
+                                addStyleFirstColumn = true;
                             }
                         }
                     }
@@ -1125,7 +1129,8 @@ namespace SATProcessCore.BusinessLayer
                                         }
                                         if (!addStyleFirstColumn2)
                                         {
-                                            style_td.Insert((style_td.Length - 1), "border-left:none;", 1).ToString();
+                                            AddBorderLeftNone(style_td);
+                                            addStyleFirstColumn2 = true;
                                         }
                                         tbl.AppendFormat("<td {0}>{1}</td>", style_td.ToString(), dr[dtcol.ColumnName].ToString());
                                     }
@@ -1156,6 +1161,19 @@ namespace SATProcessCore.BusinessLayer
                 throw new Exception("CreateNewTableHtml: " + ex.Message);
             }
             return tbl.ToString();
+        }
+
+        private static void AddBorderLeftNone(StringBuilder style)
+        {
+            int pos = (" " + style.ToString()).IndexOf(" style=\"", StringComparison.OrdinalIgnoreCase);
+            if (pos >= 0)
+            {
+                style.Insert(pos + 7, "border-left:none;");
+            }
+            else
+            {
+                style.Append("style=\"border-left:none;\" ");
+            }
         }
         #endregion // METHODS
     }
