@@ -452,8 +452,6 @@ namespace SATProcessCore.BusinessLayer
 
                 try
                 {
-                    execution.CurrentAttempt = 0;
-
                     BitacoraHeader.Detalles = new List<CLS_Bitacora_Info>();
 
                     ProjectPermission permission = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance().GetByUserInitials(gUsuario.Iniciales, "");
@@ -533,6 +531,8 @@ namespace SATProcessCore.BusinessLayer
                             InsertBitacora(project.Id, "Importacion Ok", 1);
                         }
                     }
+
+                    execution.CurrentAttempt = 0;
                 }
                 catch (Exception ex)
                 {
@@ -600,6 +600,8 @@ namespace SATProcessCore.BusinessLayer
                     Description = $"Cuadrar Periodos Faltantes - [{CONFIG.ProjectCode} - {CONFIG.ProjectName}]",
                     IdProject = Convert.ToInt32(CONFIG.ProjectCode),
                 };
+
+                bool processFailed = false;
 
                 CLS_Bitacora_BAL.Save(BitacoraHeader);
 
@@ -803,6 +805,11 @@ namespace SATProcessCore.BusinessLayer
 
                                             //actualizar los faltantes
                                             var msgCFDIsFaltantes = cFDIsFaltantesBAL.ImportarCFDIsFaltantes(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
+
+                                            if (!string.IsNullOrWhiteSpace(msgCuadresDiariosMVSCFDIs) || !string.IsNullOrWhiteSpace(msgCFDIsFaltantes))
+                                            {
+                                                hasError = true;
+                                            }
                                         }
                                         else
                                         {
@@ -835,12 +842,14 @@ namespace SATProcessCore.BusinessLayer
                         BitacoraHeader.Detalles.Add(BitacoraDetail);
                     }
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
+                    processFailed = true;
+                    BitacoraHeader.Message = ex.Message;
                 }
                 finally
                 {
-                    BitacoraHeader.Success = BitacoraHeader.Detalles.Count == BitacoraHeader.Detalles.Where(x => x.Success == true).Count();
+                    BitacoraHeader.Success = !processFailed && BitacoraHeader.Detalles.Count == BitacoraHeader.Detalles.Where(x => x.Success == true).Count();
                     CLS_Bitacora_BAL.Save(BitacoraHeader);
                 }
 
