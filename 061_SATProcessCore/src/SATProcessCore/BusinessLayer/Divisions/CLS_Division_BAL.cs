@@ -133,7 +133,7 @@ namespace SATProcessCore.BusinessLayer.Divisions
         /// <param name="splitRequests">Solicitudes divididas para su posterior persistencia en 
         ///     la base de datos</param>
         /// <param name="numberOfDivisions">Numero de divisiones</param>
-        private void SplitDates(DateTime startDate, DateTime endDate, LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo satRequest, List<SATProcessCore.EntityObjects.CLS_SolicitudesDivididasInfo> splitRequests, ref int numberOfDivisions)
+        private void SplitDates(DateTime startDate, DateTime endDate, LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess.CLS_SolicitudInfo satRequest, List<SATProcessCore.EntityObjects.CLS_SolicitudesDivididasInfo> splitRequests, ref int numberOfDivisions, int subDaySplits = 0)
         {
             try
             {
@@ -164,14 +164,15 @@ namespace SATProcessCore.BusinessLayer.Divisions
                     {
                         splitRequests.Add(splitRequest);
 
-                        // The cap counts valid ranges found so far, not recursion depth, and
-                        // applies only to sub-day ranges.
+                        // The cap counts valid ranges found so far and the sub-day splits that
+                        // led to this range, and applies only to sub-day ranges.
                         if (!isTwoDays
-                            && numberOfDivisions >= SATProcessCore.BusinessLayer.Divisions.CLS_Division_BAL.MaxDivisionsPerDay)
+                            && (numberOfDivisions >= SATProcessCore.BusinessLayer.Divisions.CLS_Division_BAL.MaxDivisionsPerDay
+                                || subDaySplits >= SATProcessCore.BusinessLayer.Divisions.CLS_Division_BAL.MaxDivisionsPerDay))
                         {
                             throw new Exception("Se ha excedido el máximo de divisiones por día.");
                         }
-                        SplitDates(sdate, edate, satRequest, splitRequests, ref numberOfDivisions);
+                        SplitDates(sdate, edate, satRequest, splitRequests, ref numberOfDivisions, isTwoDays ? 0 : subDaySplits + 1);
                     }
                     else
                     {
