@@ -297,8 +297,8 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
                 {
                     foreach (CLS_SchedulingDocument_Info scheduling in Schedulings)
                     {
-                        // Each occurrence is removed in its own try block, so a failure on one
-                        // does not stop the others, and the rebuild still runs. Its template
+                        // A failure removing an occurrence is rethrown, so the rebuild does not
+                        // run next to old occurrences. Its template
                         // fields, its task and its companies are removed before the document row.
                         try
                         {
@@ -322,7 +322,7 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
                             }
                             SchedulingDocument.Delete(scheduling.Id);
                         }
-                        catch { }
+                        catch { throw; }
                     }
                 }
                 #endregion
@@ -1697,12 +1697,11 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
         {
             try
             {
-                // Solicitudes is created once, outside the project loop. Each SendRequest call
-                // therefore receives the requests of all projects handled so far, not only the
-                // current one.
-                List<CLS_SolicitudUsuario_Info> Solicitudes = new List<CLS_SolicitudUsuario_Info>();
+                // Solicitudes is created for each project, so each SendRequest call receives
+                // only the current project's request.
                 foreach (Project project in Projects)
                 {
+                    List<CLS_SolicitudUsuario_Info> Solicitudes = new List<CLS_SolicitudUsuario_Info>();
                     // The range must match startDate and endDate exactly. ByWebScraping is true
                     // only when a matching range exists and it has ByWebService false; without a
                     // match it is false.
