@@ -56,9 +56,9 @@ namespace SATProcessCore.BusinessLayer.Historics
                 log.ProcessStep = "Procesando Detalles";
                 foreach (var detail in analysis.Details)
                 {
-                    // Stopped, Processed and Done months are skipped, so rerunning an analysis
-                    // resumes only the months still waiting, failing or part-way through.
-                    if (detail.Step != eHistoricStep.Stopped && detail.Step != eHistoricStep.Processed && detail.Step != eHistoricStep.Done)
+                    // Stopped and Done months are skipped, so rerunning an analysis resumes the
+                    // months still waiting, failing, part-way through or Processed.
+                    if (detail.Step != eHistoricStep.Stopped && detail.Step != eHistoricStep.Done)
                     {
                         ProcessDateRange(detail);
                     }
@@ -504,7 +504,8 @@ namespace SATProcessCore.BusinessLayer.Historics
         }
 
         /// <summary>
-        /// Retries every second with no limit on any error. A month with no invoices in the
+        /// Retries every second with no limit while the error message contains TIMEOUT; any other
+        /// error is rethrown. A month with no invoices in the
         /// database returns an empty list, which DownloadInvoicesByVolume handles by requesting the
         /// whole month.
         /// </summary>
@@ -601,8 +602,12 @@ namespace SATProcessCore.BusinessLayer.Historics
 
                     return missingInvoices;
                 }
-                catch (Exception)
+                catch (Exception e)
                 {
+                    if (!e.Message.ToUpper().Contains("TIMEOUT"))
+                    {
+                        throw;
+                    }
                     Thread.Sleep(1000);
                 }
             }
@@ -748,9 +753,13 @@ namespace SATProcessCore.BusinessLayer.Historics
                 // just the current one.
                 foreach (var historicProject in configuration.HistoricProjects.FindAll(x => x.Process))
                 {
-                    // Assumes every processed historic project is among the user's permitted
-                    // projects; Find returns null otherwise.
-                    CLS_Analysis_Info analysis = new CLS_Analysis_BAL(projects.Find(x => x.Id == historicProject.ID).EbookConnectionString).GetAnalysisByExecutionID(execution.ID, true);
+                    // Historic projects not among the user's permitted projects are skipped.
+                    var project = projects.Find(x => x.Id == historicProject.ID);
+                    if (project == null)
+                    {
+                        continue;
+                    }
+                    CLS_Analysis_Info analysis = new CLS_Analysis_BAL(project.EbookConnectionString).GetAnalysisByExecutionID(execution.ID, true);
                     if (!analysis.IsNullObject)
                     {
                         analyzes.Add(analysis);
