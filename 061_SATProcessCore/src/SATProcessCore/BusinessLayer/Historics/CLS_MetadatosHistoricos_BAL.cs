@@ -129,6 +129,8 @@ namespace SATProcessCore.BusinessLayer.Historics
             // One lock file per project, so imports of different projects never wait on each
             // other. ProjectId 0 (the default) shares one lock among all callers that omit it.
             string LockFile = Path.Combine(LockFolder, $"{ProjectId}.lock");
+            bool LockOwned = false;
+            SqlConnection Connection = null;
             try
             {
                 int LockCounter = 0;
@@ -165,10 +167,10 @@ namespace SATProcessCore.BusinessLayer.Historics
                 }
                 // The lock file only marks that an import is running; the FileStream is disposed
                 // at once, so the lock is the file's existence, not an open handle.
-                if (!File.Exists(LockFile))
-                    File.Create(LockFile).Dispose();
+                new FileStream(LockFile, FileMode.CreateNew).Dispose();
+                LockOwned = true;
 
-                SqlConnection Connection = new SqlConnection(ConnectionString);
+                Connection = new SqlConnection(ConnectionString);
                 Connection.Open();
 
                 // A name starting with '#' makes a session temporary table, so it only exists on
@@ -196,8 +198,8 @@ namespace SATProcessCore.BusinessLayer.Historics
                     Global.Funciones.Log($"SP_BulkInsertToTables: {DT.Rows[0]["ERRORMESSAGE"]}", $"DescargaMetadatosHistoricos_{ProjectId}");
                 }
 
-                // The connection is closed only on this success path; on an exception control goes
-                // straight to the catch block.
+                // The connection is closed here on success; on an exception the catch block
+                // disposes it.
                 Connection.Close();
                 if(Connection != null)
                     Connection.Dispose();
@@ -207,9 +209,10 @@ namespace SATProcessCore.BusinessLayer.Historics
             }
             catch(Exception ex)
             {
-                // The lock file is removed on every failure too, so a failed import does not leave
-                // the next one waiting the full eleven minutes.
-                if (File.Exists(LockFile))
+                // The lock file this import created is removed on every failure too, so a failed
+                // import does not leave the next one waiting the full eleven minutes.
+                Connection?.Dispose();
+                if (LockOwned && File.Exists(LockFile))
                     File.Delete(LockFile);
                 Global.Funciones.Log($"ERROR: {ex.Message}", $"DescargaMetadatosHistoricos_{ProjectId}");
                 throw new Exception($"ImportMetadata: {ex.Message}");
