@@ -88,7 +88,7 @@ namespace SATProcessCore.BusinessLayer.Procesos
                     _info.Description = LorvavexProcess.DESCRIPTION;
 
                     S0Client = new CLS_ServerZeroClient(_info);
-                    S0Client.Connect("localhost", 3578, 1000);
+                    S0Client.Connect(LorvavexProcess.SERVER0IP, LorvavexProcess.SERVER0PORT, 1000);
                 }
             }
             catch (Exception e)
@@ -422,10 +422,10 @@ namespace SATProcessCore.BusinessLayer.Procesos
                     CLS_Book _libro = new CLS_Book();
                     _libro.ConnectionString = connString;
 
-                    if (!_libro.ChkifBookExists("gMaestraSAT") && !_libro.ChkifBookExists("gMetadatosSAT"))
+                    if (!_libro.ChkifBookExists("gMaestraSAT") || !_libro.ChkifBookExists("gMetadatosSAT"))
                     {
-                        // A project is reported here only when both books are missing. If either
-                        // book exists, the project is reconciled.
+                        // A project is reported here when either book is missing. Only when both
+                        // books exist is the project reconciled.
                         resultado += "El proyecto " + projectName + " no contiene el Book gMaestraSAT o gMetadatosSAT\n";
                     }
                     else
