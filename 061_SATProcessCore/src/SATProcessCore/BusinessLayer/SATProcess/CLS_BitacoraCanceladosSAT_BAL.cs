@@ -473,7 +473,7 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                 FieldName = "VistoPor",
                 Description = "Visto por",
                 Coord_X = 5,
-                Coord_Y = 225,
+                Coord_Y = 285,
                 Width = 112,
                 Length = 200,
                 TabIndex = 70,
