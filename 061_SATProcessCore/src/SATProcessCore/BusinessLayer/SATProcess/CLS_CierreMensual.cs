@@ -126,9 +126,12 @@ namespace SATProcessCore.BusinessLayer.SATProcess
             //Verificar que no exista un cierre global para el mes, año y proyecto correspondiente
             var global_closing_bal = new CLS_GlobalClosings_BAL("");
             CLS_GlobalClosings_Info global_closing_info = global_closing_bal.GetEntityObjectByYearMonthAndProjectID(year, month, project_info.Id);
-            // By this point mes.Cerrado is known to be false, so this condition is never true and
-            // an existing global closing does not stop the process.
-            if (global_closing_info != null && mes.Cerrado) return;
+            // An existing global closing for this month marks it closed and stops the process.
+            if (global_closing_info != null)
+            {
+                mes.Cerrado = true;
+                return;
+            }
 
             //Verificar que todas las solicitudes mensuales estén cerradas
             if (solicitudUsuarioBAL.GetSolicitudesFaltantes(year, month, project_info.Id) > 0) return;
@@ -234,14 +237,14 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                 {
                     try
                     {
-                        // Errors from the averaging are swallowed, so a failure here is never
-                        // logged and does not stop the other projects.
+                        // Errors from the averaging are logged and do not stop the other
+                        // projects.
                         averageDaily?.issued(projectId);
                         averageDaily?.received(projectId);
                     }
-                    catch (Exception)
+                    catch (Exception ex)
                     {
-
+                        Funciones.Log("CalculateInvoiceVolume: " + ex.Message, EventLogEntryType.Error, 0);
                     }
                 }
             }
