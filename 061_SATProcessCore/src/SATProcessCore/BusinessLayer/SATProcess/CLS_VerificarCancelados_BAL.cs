@@ -137,7 +137,8 @@ namespace SATProcessCore.BusinessLayer.SATProcess
                             // The work runs on its own long-running task, so this loop returns
                             // without waiting for it. Cancelling the token only prevents tasks
                             // that have not started yet.
-                            Task.Factory.StartNew(() => SolicitarMetadatosCancelados(iproject, exec_bal, exec_info), MonitoringTokenSource.Token, TaskCreationOptions.LongRunning, TaskScheduler.Default);
+                            Task.Factory.StartNew(() => SolicitarMetadatosCancelados(iproject, exec_bal, exec_info), MonitoringTokenSource.Token, TaskCreationOptions.LongRunning, TaskScheduler.Default)
+                                .ContinueWith(t => { try { exec_info.Executing = false; exec_bal.SaveFile(exec_info); } catch { } }, CancellationToken.None, TaskContinuationOptions.OnlyOnCanceled, TaskScheduler.Default);
                         }
                     }
                     catch (Exception ex)
