@@ -33,8 +33,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
         #endregion NUEVO IMPLEMENTACION
         /// <summary>
         /// This is the fallback for any code, status and action combination not found in Routes.
-        /// Its "5000" code and Detenido current status are overwritten on every miss in
-        /// GetNextRoute. Its NewStatus is always Detenido.
+        /// On every miss GetNextRoute builds a new route like it, carrying the caller's code and
+        /// current status. Its NewStatus is always Detenido.
         /// </summary>
         private static Route DEFAULT_ROUTE = new Route("5000",
             SolicitudSAT.Status.Detenido,
@@ -149,7 +149,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     new Route("1016", SolicitudSAT.Status.Aceptada, Acciones.Verificar, SolicitudSAT.Status.NoEncontrada, StatusBal.DiccionarioCodigos["1016"]),
                     new Route("1016", SolicitudSAT.Status.EnProceso, Acciones.Verificar, SolicitudSAT.Status.NoEncontrada, StatusBal.DiccionarioCodigos["1016"]),
                     new Route("5003", SolicitudSAT.Status.Rechazada, Acciones.Verificar, SolicitudSAT.Status.Rechazada, StatusBal.DiccionarioCodigos["5003"]),
-                    new Route("5002", SolicitudSAT.Status.EnProceso, Acciones.Verificar, SolicitudSAT.Status.PorDividir, StatusBal.DiccionarioCodigos["1016"]),
+                    new Route("5002", SolicitudSAT.Status.EnProceso, Acciones.Verificar, SolicitudSAT.Status.PorDividir, StatusBal.DiccionarioCodigos["5002"]),
                     new Route("5004", SolicitudSAT.Status.Rechazada, Acciones.Verificar, SolicitudSAT.Status.Finalizado, StatusBal.DiccionarioCodigos["5004"]),
                 #endregion NUEVA SOLICITUD
 
@@ -235,10 +235,14 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 Texto.AppendLine(string.Format("CurrentAction: {0}", currentAction));
                 Funciones.Log(Texto.ToString(), "FailRuta");
 
-                // This is the shared DEFAULT_ROUTE object, not a copy. The two assignments below
-                // change it for every holder of that reference. They echo the caller's code and
+                // This is a new route built like DEFAULT_ROUTE, not the shared object. The two
+                // assignments below change only this copy. They echo the caller's code and
                 // status while leaving Accion as Detener and NewStatus as Detenido.
-                Route defaultResut = DEFAULT_ROUTE;
+                Route defaultResut = new Route(codeResult,
+                    currentStatus,
+                    Acciones.Detener,
+                    SolicitudSAT.Status.Detenido,
+                    "La solicitud a sido detenida.");
                 defaultResut.CodeResult = codeResult;
                 defaultResut.CurrentStatus = currentStatus;
 
