@@ -472,9 +472,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
         /// <param name="SolicitudInfo">objeto de tipo CLS_SolicitudInfo</param>
         public int Save(CLS_SolicitudInfo SolicitudInfo)
         {
-            // The retry loop has no limit. Timeouts wait 5 seconds before retrying. Any other
-            // error retries at once and keeps doing so for as long as the error lasts, so the
-            // caller blocks until the save succeeds.
+            // Timeouts wait 5 seconds and retry with no limit, so the caller blocks until the
+            // save succeeds. Any other error is passed on to the caller.
             while (true)
             {
                 try
@@ -491,6 +490,10 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     if (SolicitudDAL.SQLFunctions.IsATimeOut(error.Message))
                     {
                         Thread.Sleep(5000);
+                    }
+                    else
+                    {
+                        throw;
                     }
                 }
             }
@@ -868,8 +871,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 }
                 else
                 {
-                    // Verification runs inside this loop on the list being built up, so the
-                    // requests added earlier are processed again on each pass.
+                    // Verification runs once after this loop, over the whole list.
                     foreach (CLS_SolicitudInfo SolicitudSATMetadatos in metadataSolicitudes)
                     {
                         SolicitudSATMetadatos.ProjectId = SolicitudUsuario.IdProject;
@@ -880,7 +882,10 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                             continue;
                         }
                         SolicitudesSATMetadatos.Add(SolicitudSATMetadatos);
+                    }
 
+                    if (SolicitudesSATMetadatos.Exists(x => x.EstatusAuditaNET != SolicitudSAT.Status.Finalizado))
+                    {
                         // A status file left by an earlier run restores the Sent, Verified and
                         // other flags before verifying. It is dropped afterwards and written again
                         // from the current flags.
@@ -888,7 +893,6 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                             metadataStatus.RestoreStatus(SolicitudUsuario.IdInterno, SolicitudesSATMetadatos);
 
                         VerificacionMetadatos(SolicitudesSATMetadatos, CompaniaInfo.Rfc, SolicitudUsuario, progreso);
-
                     }
                 }
                 if (metadataStatus.ExistFile(SolicitudUsuario.IdInterno))
@@ -943,8 +947,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 ListSolicitudInfo.ForEach(x => ListSAT.Add(x));
                 
                 // MaximoActual is the index of the last request in the copy, taken before any
-                // split adds children. It marks the point where new children are handed to
-                // recursive verification.
+                // split adds children. New children are handed to recursive verification right
+                // after their parent is split.
                 int MaximoActual = ListSAT.Count - 1;
                 int nActual = 0;
                 //Iterar para hacer las solicitudes
@@ -1007,10 +1011,9 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                         // code.
                         if (!iSolicitud.Sent)
                             continue;
-                        // This loop ends only on Terminada or Rechazada, on expiry, or on
-                        // Detenido. A verification that keeps throwing raises NumVerificaciones in
-                        // the catch but never leaves the loop because of it. The retry cap is
-                        // checked only before the loop starts.
+                        // This loop ends on Terminada or Rechazada, on expiry, on Detenido, or
+                        // when NumVerificaciones reaches the retry cap. Between attempts it waits
+                        // before verifying again.
                         while (VerificacionInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada &&
                                VerificacionInfo.EstatusAuditaNET != SolicitudSAT.Status.Rechazada)
                         {
@@ -1051,6 +1054,12 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                                 // successful pass or the Save after the loop.
                                 iSolicitud.NumVerificaciones++;
                             }
+                            if (iSolicitud.NumVerificaciones >= Properties.Settings.Default.MaxIntentsMetadata)
+                                break;
+                            // Two verifications per hour, as the alert for the retry cap assumes.
+                            if (VerificacionInfo.EstatusAuditaNET != SolicitudSAT.Status.Terminada &&
+                                VerificacionInfo.EstatusAuditaNET != SolicitudSAT.Status.Rechazada)
+                                Thread.Sleep(TimeSpan.FromMinutes(30));
                         }
                         if (VerificacionInfo.EstatusAuditaNET == SolicitudSAT.Status.Terminada ||
                             VerificacionInfo.EstatusAuditaNET == SolicitudSAT.Status.Rechazada)
@@ -1079,13 +1088,13 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                             iSolicitud.IsValid = false;
                             Save(iSolicitud);
 
-                            //Se guardan las Solicitudes y se verifican si es el maximo de memoria
+                            //Se guardan las Solicitudes y se verifican las nuevas que aun no se han enviado
                             foreach (CLS_SolicitudInfo iSolicitudInfo in ListSolicitudInfo)
                             {
                                 try
                                 {
                                     iSolicitudInfo.Id = Save(iSolicitudInfo);
-                                    if (nActual == MaximoActual)
+                                    if (!ListSAT.Contains(iSolicitudInfo) && !iSolicitudInfo.Sent)
                                         ExecuteVerificacionMetadatos(iSolicitudInfo, RFC);
                                 }
                                 catch (Exception ex)
@@ -1200,10 +1209,9 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             CLS_Verificacion_BAL Verificacion_BAL = new CLS_Verificacion_BAL(ConnectionString);
             Verificacion_BAL.ConnectionString = ConnectionString;
 
-            // This is integer division done before the cast to double. Example: 2 requests give
-            // 100 / 6 = 16. With more than 33 requests the result is 0, and an empty list divides
-            // by zero and throws before the loop.
-            double progreso_unidad = (double)(100 / (ListSolicitudSAT.Count * 3));
+            // The division is done in floating point. Example: 2 requests give 100 / 6, about
+            // 16.67. An empty list gives infinity and the loop does not run.
+            double progreso_unidad = (double)(100.0 / (ListSolicitudSAT.Count * 3));
             foreach (CLS_SolicitudInfo iSolicitudInfo in ListSolicitudSAT)
             {
                 try
@@ -1431,7 +1439,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 int ReinicializarCantidad = Convert.ToInt32(Total == DBNull.Value ? 0 : Total);
                 if (ReinicializarCantidad > CLS_EnvioSolicitudUsuario._LimiteCFDIsSAT)
                 {
-                    // This returns the number of ranges saved, or 0 if building them failed.
+                    // This returns the number of ranges saved, and throws if building them failed.
                     SatelitesSent = BuildSolicitudSATByRango(SolicitudUsuario, CompaniaInfo.Rfc, DtMetadataResult);
                 }
                 else
@@ -1515,9 +1523,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 // Realizar la verificación de la Solicitud
                 CLS_VerificacionInfo _VerificacionInfo = _VerificacionP.ExecVerificarSolicitud(SolicitudSAT);
                 DataTable dtMeta = null;
-                // Paquetes is used without a null check, so a verification with no package list
-                // throws here.
-                if (_VerificacionInfo != null && _VerificacionInfo.Paquetes.Count > 0)
+                // A verification with no package list is treated as a request without metadata.
+                if (_VerificacionInfo != null && _VerificacionInfo.Paquetes != null && _VerificacionInfo.Paquetes.Count > 0)
                 {
                     //Total de CFDIs segun al verificar la solicitud
                     TotalCFDIs = _VerificacionInfo.NumeroCFDIs;
@@ -1687,9 +1694,9 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 return ListaRangos.Count;
                 #endregion [=====Separacion Solicitudes=====]
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                return (0);
+                throw new Exception("BuildSolicitudSATByRango: " + ex.Message);
             }
         }
 
@@ -1720,14 +1727,13 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
                 foreach (CLS_EnvioSolicitudUsuario.Rango Rango in ListaRangos)
                 {
-                    // Every range creates a request with the full user date range rather than the
-                    // range's own dates, so all of them cover the same period.
+                    // Every range creates a request with the range's own dates.
                     CLS_SolicitudInfo SolicitudSATMetadatos = new CLS_SolicitudInfo()
                     {
                         IdSolicitudUsuario = SolicitudUsuario.IdInterno,
                         FechaSolicitud = SolicitudUsuario.Fecha,
-                        FechaInicial = SolicitudUsuario.FechaInicial,
-                        FechaFinal = SolicitudUsuario.FechaFinal,
+                        FechaInicial = Rango.Inicial,
+                        FechaFinal = Rango.Final,
                         RFCSolicitante = RFC,
                         RFCEmisor = SolicitudUsuario.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos ? RFC : "",
                         RFCReceptor = SolicitudUsuario.TipoComprobante == CLS_SolicitudUsuario_Info.Tipo_Comprobante.Recibidos ? RFC : "",
@@ -1740,9 +1746,9 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 return (1);
                 #endregion [=====Separacion Solicitudes=====]
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                return (0);
+                throw new Exception("BuildSolicitudUsuarioBySolicitudSATExistente: " + ex.Message);
             }
         }
         private void SaveinCFDIDiario(DataTable dtMetadatos, CLS_SolicitudInfo SolicitudInfo)
