@@ -299,13 +299,12 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
                 if (AnioFin == DateTime.Now.Year)
                 {
-                    // Early in the month, the end moves back to the last day of the month before
-                    // the previous one. Note that the month comes from AddMonths but the year from
-                    // Now, so in January this builds December of the current year.
+                    // Early in the month, the end moves back to 23:59:59 on the last day of the
+                    // month before the previous one; in January that is November of last year.
                     if (DateTime.Now.Day < DiasRespaldo)
                     {
-                        DateTime firstDayPreviousMonth = new DateTime(DateTime.Now.Year, DateTime.Now.AddMonths(-1).Month, 1);
-                        FechaFinal = firstDayPreviousMonth.AddDays(-1);
+                        DateTime firstDayPreviousMonth = new DateTime(DateTime.Now.AddMonths(-1).Year, DateTime.Now.AddMonths(-1).Month, 1);
+                        FechaFinal = firstDayPreviousMonth.AddSeconds(-1);
                     }
                     else
                     {
@@ -398,6 +397,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
             try
             {
+                IsMultiCompany = false;
                 if (CallBack != null)
                 {
                     // With a callback supplied, the run happens on a thread that the callback
@@ -430,8 +430,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
         {
             try
             {
-                // Set for good. A later single-project Start on the same instance still counts as
-                // multi-company.
+                // Marks this run as multi-company. A later single-project Start clears it again.
                 IsMultiCompany = true;
                 if (CallBack != null)
                 {
@@ -659,6 +658,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 };
 
                 this.ConnectionString = ConnectionString;
+                _ConnectionString = ConnectionString;
             }
             catch (Exception ex)
             {
@@ -707,7 +707,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     ServerZeroFeedBack = msg.Trim();
                 }
                 
-                var path = Path.Combine(ExecutionPath, "ServiceLog", "SATProcessTMP");
+                var path = Path.Combine(string.IsNullOrWhiteSpace(ExecutionPath) ? AppDomain.CurrentDomain.BaseDirectory : ExecutionPath, "ServiceLog", "SATProcessTMP");
 
                 if (!Directory.Exists(path))
                 {
@@ -748,10 +748,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
                 DateTime UtcNow = Global.Funciones.GetDateTimeNow();
 
-                // ProcessingStartDate minus now is negative for a request that started in the
-                // past. Only the Hours part of the TimeSpan is read, never its total, and Hours
-                // stays below 24. In that case the timeout exception is never raised.
-                if ((CentralUserRequest.ProcessingStartDate - UtcNow).Hours >= 24)
+                // Raises the timeout when the request started 24 hours or more ago.
+                if ((UtcNow - CentralUserRequest.ProcessingStartDate).TotalHours >= 24)
                 {
                     Timeout = true;
                     throw new Exception("Tiempo máximo de verificación alcanzado (más de 1 día).");
@@ -786,7 +784,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 DiarioList = CargarConteoMetadatos(DiarioList, TipoComprobante, Rfc, StartDate, EndDate);
                 DiarioList = CargarConteoComprobantes(DiarioList, TipoComprobante, Rfc, StartDate, EndDate);
                 // TotalMissing sums SAT count minus local count per day. Days where the local
-                // count is higher subtract, so surpluses can cancel gaps on other days.
+                // count is higher add nothing, so surpluses cannot cancel gaps on other days.
                 int TotalDifference = TotalMissing(DiarioList, TipoComprobante);
                 bool SATRequestsGenerated = false;
 
@@ -1106,16 +1104,16 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
 
                 RepasoBAL = new CLS_Repaso_BAL(_ConnectionString);
                 // Reuses an existing check record for the same dates, type and project in each
-                // database, so a repeated run makes no duplicate. It reads the properties
-                // FechaInicial and FechaFinal, not the parameters.
-                var ObjRuta = RepasoBAL.GetEntityObjectByDatesTypeAndProjectID(FechaInicial, FechaFinal, TipoRep, ProjectID);
-                var ObjRutaCentral = RepasoBALCentral.GetEntityObjectByDatesTypeAndProjectID(FechaInicial, FechaFinal, TipoRep, ProjectID);
+                // database, so a repeated run makes no duplicate. It uses the run's dates passed
+                // as parameters.
+                var ObjRuta = RepasoBAL.GetEntityObjectByDatesTypeAndProjectID(StartDate, EndDate, TipoRep, ProjectID);
+                var ObjRutaCentral = RepasoBALCentral.GetEntityObjectByDatesTypeAndProjectID(StartDate, EndDate, TipoRep, ProjectID);
 
                 var Repaso_Detail = new SATProcessCore.EntityObjects.SATWSProcess.CLS_Repaso_Info()
                 {
                     IdInterno = Guid.NewGuid().ToString(),
-                    FechaInicial = FechaInicial,
-                    FechaFinal = FechaFinal,
+                    FechaInicial = StartDate,
+                    FechaFinal = EndDate,
                     Fecha = DateTime.Now,
                     EstatusSolicitud = SATProcessCore.EntityObjects.SATWSProcess.CLS_Repaso_Info.Estatus_Solicitud.Procesando,
                     ModoEnvio = ModoEnv,
@@ -1834,9 +1832,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 }
 
                 // These result codes make the range get split into smaller requests, each
-                // downloaded recursively. Their counts are added to result, and the catch turns a
-                // failing piece into -1, so result can come out lower than the true number of
-                // rows.
+                // downloaded recursively. Their counts are added to result, and a failing piece
+                // makes this call return -1 as well.
                 var SATResultCodes = new string[] { "5003", "5002", "5008", "5009" };
 
                 if (SATResultCodes.Any(x => x == VerificacionInfo.CodEstatus))
@@ -1853,7 +1850,13 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                         newUserRequest.IdInterno = Guid.NewGuid().ToString();
                         newUserRequest.FechaInicial = range.StartDate;
                         newUserRequest.FechaFinal = range.EndDate;
-                        result = result + DownloadAndImportMetadata(newUserRequest);
+                        int rangeResult = DownloadAndImportMetadata(newUserRequest);
+                        if (rangeResult.Equals(-1))
+                        {
+                            MetadataResults.Add(-1);
+                            return -1;
+                        }
+                        result = result + rangeResult;
                     }
                 }
 
@@ -2031,7 +2034,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             {
                 ListDiario.ForEach(x => x.Diferencia = x.CantidadRecibidoSAT - x.CantidadRecibidosBD);
             }
-            return ListDiario.Sum(x => x.Diferencia);
+            return ListDiario.Sum(x => Math.Max(x.Diferencia, 0));
         }
 
         private List<string> GetMissingUUIDs(DateTime startDate, DateTime endDate, CLS_SolicitudUsuario_Info.Tipo_Comprobante tipoComprobante, string RFC)
@@ -2062,7 +2065,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             }
             catch (Exception)
             {
-                return UUIDs;
+                throw;
             }
         }
 
