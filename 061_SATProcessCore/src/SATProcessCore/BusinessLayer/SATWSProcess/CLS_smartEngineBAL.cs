@@ -1083,7 +1083,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 {
                     var allRequest = solicitudBAL
                         .GetRequestsInfoByIDRequest(solicitudInfoSAT.IdSolicitudUsuario)
-                        .FindAll(x => x.EstatusAuditaNET != SolicitudSAT.Status.Dividida ||
+                        .FindAll(x => x.EstatusAuditaNET != SolicitudSAT.Status.Dividida &&
                         !(x.EstatusAuditaNET == SolicitudSAT.Status.Expirada));
 
                     // CheckCFDI is set on both copies of the user request only when the filtered
@@ -1975,7 +1975,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 TipoComprobante = string.IsNullOrWhiteSpace(solicitudInfo.RFCEmisor) ? CLS_SolicitudUsuario_Info.Tipo_Comprobante.Recibidos : CLS_SolicitudUsuario_Info.Tipo_Comprobante.Emitidos,
                 ModoEnvio = CLS_SolicitudUsuario_Info.Modo_Envio.Usuario,
                 FechaInicial = lsSolicitudSAT[0].FechaInicial,
-                FechaFinal = lsSolicitudSAT[lsSolicitudSAT.Count -1].FechaInicial,
+                FechaFinal = lsSolicitudSAT[lsSolicitudSAT.Count -1].FechaFinal,
                 TipoSolicitud = "CFDI",
                 Metadatos = true,
                 CFDI = true,
@@ -2195,7 +2195,11 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     }
                     else PhpWebScrapingBAL.DownloadAndImportXml(satRequest.FechaInicial, satRequest.FechaFinal, satRequest.InvoiceType, false);
                 }
-                catch (Exception) { }
+                catch (Exception ex)
+                {
+                    Funciones.Log("DownloadSATRequestByWebScraping: " + ex.Message, $"Smart-Engine-{_ProjectId}");
+                    return;
+                }
 
                 var documentLogBAL = new CLS_ScheduledDocumentLog_BAL("");
                 var source = projectUserRequest.ByWebScraping ? "[Web Scraping]" : "[Web Service]";
