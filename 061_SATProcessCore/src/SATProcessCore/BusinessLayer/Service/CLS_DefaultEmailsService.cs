@@ -51,10 +51,12 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
                 finally
                 {
-                    // Close is called only while the channel is open; a faulted channel is left as
-                    // it is.
+                    // Close is called only while the channel is open; otherwise the channel is
+                    // aborted.
                     if (client.State == System.ServiceModel.CommunicationState.Opened)
                         client.Close();
+                    else
+                        client.Abort();
                 }
 
                 return item_resultado;
