@@ -325,6 +325,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 // Aceptada after the rollback. Processing is reset only after that save.
                 ChangeEstatus(_SolicitudInfo, _SolicitudInfo.EstatusAuditaNET);
                 Processing = false;
+                throw;
             }
 
         }
