@@ -35,8 +35,8 @@ namespace SATProcessCore.BusinessLayer.Service
         {
             try
             {
-                // The SOAP header uses the credentials from ProductsServiceCredential and not the
-                // Credentials property, so the values passed to the constructor are not used here.
+                // The SOAP header uses the Credentials property when a user name was given to the
+                // constructor; otherwise it falls back to the values from ProductsServiceCredential.
                 var _Credential = new ProductsServiceCredential();
 
                 using (var _Service = new ProductsService.Service())
@@ -45,8 +45,8 @@ namespace SATProcessCore.BusinessLayer.Service
                     // into the SOAP header.
                     _Service.AuthSoapHdValue = new AuthSoapHd
                     {
-                        UserName = CLS_Encryption.Encrypt(_Credential.Username),
-                        Password = CLS_Encryption.Encrypt(_Credential.Password)
+                        UserName = CLS_Encryption.Encrypt(this.Credentials.Username ?? _Credential.Username),
+                        Password = CLS_Encryption.Encrypt(this.Credentials.Username != null ? this.Credentials.Password : _Credential.Password)
                     };
 
                     return _Service.GetProductos(license, projectId);
