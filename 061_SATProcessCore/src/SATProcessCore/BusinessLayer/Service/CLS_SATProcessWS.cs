@@ -50,6 +50,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 finally
                 {
                     if (ws_client.State == CommunicationState.Opened) { ws_client.Close(); }
+                    else if (ws_client.State == CommunicationState.Faulted) { ws_client.Abort(); }
                 }
 
                 return inserted_id;
@@ -124,6 +125,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         if (ws_client != null && ws_client.State == CommunicationState.Opened)
                         {
                             ws_client.Close();
+                        }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
                         }
                     }
                 }
