@@ -52,9 +52,10 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
                 finally
                 {
-                    // The client is closed only when it reached Opened; a faulted client is left
-                    // as is, since Close on it would throw and hide the first error.
+                    // The client is closed only when it reached Opened; any other client is aborted,
+                    // since Close on a faulted one would throw and hide the first error.
                     if (ws_client.State == CommunicationState.Opened) { ws_client.Close(); }
+                    else { ws_client.Abort(); }
                 }
 
                 return inserted_id;
@@ -113,14 +114,21 @@ namespace SATProcessCore.BusinessLayer.Service
                         }
                         catch
                         {
-                            // One failed item does not stop the loop; the rest still go over the
-                            // same client, which may already be faulted after this error.
+                            // One failed item does not stop the loop; a client faulted by this error
+                            // is replaced by a fresh one for the rest.
                             item.Reintentos++;
+                            if (ws_client.State == CommunicationState.Faulted)
+                            {
+                                ws_client.Abort();
+                                ws_client = new ServiceClient(my_binding, ws_factory.Endpoint.Address);
+                                ws_client.ClientCredentials.UserName.UserName = Credentials.Username;
+                                ws_client.ClientCredentials.UserName.Password = Credentials.Password;
+                            }
                         }
                     }
                 }
                 finally
-                { if (ws_client.State == CommunicationState.Opened) ws_client.Close(); }
+                { if (ws_client.State == CommunicationState.Opened) ws_client.Close(); else ws_client.Abort(); }
 
                 return ListCheck_info;
             }
