@@ -501,10 +501,10 @@ namespace SATProcessCore.BusinessLayer.SystemResources
         }
         protected virtual void VerifyRamUsage()
         {
-            System.Management.ManagementObjectSearcher searcher = new System.Management.ManagementObjectSearcher(
-                "SELECT * FROM Win32_OperatingSystem");
-
-            foreach (System.Management.ManagementObject result in searcher.Get())
+            using (System.Management.ManagementObjectSearcher searcher = new System.Management.ManagementObjectSearcher(
+                "SELECT * FROM Win32_OperatingSystem"))
+            using (System.Management.ManagementObjectCollection results = searcher.Get())
+            foreach (System.Management.ManagementObject result in results)
             {
                 // WMI gives these values in kilobytes; dividing by 1024 gives megabytes.
                 double ram_free = Convert.ToDouble(result["FreePhysicalMemory"]) / 1024.0;
@@ -564,10 +564,14 @@ namespace SATProcessCore.BusinessLayer.SystemResources
         protected void VerifyDataBaseConnection(string server, string username, string password, string database)
         {
             // An empty password selects Windows authentication.
+            bool connected = false;
             if (string.IsNullOrWhiteSpace(password))
-                LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnectionWithWindowsAuth(server, database);
+                connected = LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnectionWithWindowsAuth(server, database);
             else
-                LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(server, username, password, database);
+                connected = LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(server, username, password, database);
+
+            if (!connected)
+                throw new Exception("Failed To Connect To The Database: " + database);
         }
 
         protected void VerifyDataBaseConnection(string connection_string)
@@ -645,7 +649,7 @@ namespace SATProcessCore.BusinessLayer.SystemResources
                 Int64 file_size = Convert.ToInt64(dt.Rows[0]["size"]);
 
                 if ((Convert.ToDouble(file_size) * 8.0 / 1024.0 / 1024.0) * 100.0 / 10.0 >= CriticPercent)
-                    throw new Exception("SQL Primary File (SQL Server Express Edition), Available Space: " + this.GetBytesSizeAsString(file_size * 8L) + " For Database " + connection.DataBase);
+                    throw new Exception("SQL Primary File (SQL Server Express Edition), File Size: " + this.GetBytesSizeAsString(file_size * 8L * 1024L) + " For Database " + connection.DataBase);
             }
         }
 
