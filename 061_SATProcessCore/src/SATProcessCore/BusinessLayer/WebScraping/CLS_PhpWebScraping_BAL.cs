@@ -89,9 +89,9 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         {
             string processId = Guid.NewGuid().ToString();
             string metadataFileName = string.Empty;
-            // The FIEL folder has no process id, so concurrent runs for the same project and
-            // invoice type share it, and each run deletes it in its finally block.
-            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}", invoiceType));
+            // The FIEL folder carries the process id, so concurrent runs for the same project and
+            // invoice type do not share it when each run deletes it in its finally block.
+            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}-{1}", invoiceType, processId));
             // The process id keeps XML, error and UUID folders separate per call, so deleting them
             // afterwards cannot remove another run's files.
             string xmlFolder = Path.Combine(ExecutionPath, "TEMP", "XMLS", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), processId);
@@ -447,6 +447,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         public int DownloadAndSaveXml(List<CLS_Incidents_Info> incidents, int year, int month, InvoiceType invoiceType)
         {
             string processId = Guid.NewGuid().ToString();
+            string metadataFileName = string.Empty;
             string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}", invoiceType));
             // Year and month are part of the path so different periods of the same project do not
             // share folders.
@@ -479,6 +480,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
                 string downloadResult = RunProcess(phpProcess, uuidParameters, companyRfc, MinutesForCanceledProcess);
                 Funciones.Log("PHP Result String: " + downloadResult, "PHP-CFDI_Log");
                 ValidateResult(downloadResult);
+                metadataFileName = ExtractMetadataFileName(downloadResult);
                 if (!downloadResult.Contains("DOWNLOADED: 0"))
                 {
                     int totalDowloaded = ExtractTotalByOutput(downloadResult, true);
@@ -500,9 +502,11 @@ namespace SATProcessCore.BusinessLayer.WebScraping
             {
                 try
                 {
-                    // Only the FIEL and UUID folders are removed here; xmlFolder and errorFolder
-                    // remain on disk after this call.
+                    // The metadata file is moved and all per-process folders are removed here.
+                    MoveMetadataFile(metadataFilesFolder, metadataFileName);
                     DeleteFolder(fielFolder);
+                    DeleteFolder(xmlFolder);
+                    DeleteFolder(errorFolder);
                     DeleteFolder(uuidsFilesFolder);
                 }
                 catch (Exception) { }
@@ -515,7 +519,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         /// </summary>
         public bool DownloadsAvailable(int totalInvoices)
         {
-            return ScrapingControlBAL.GetCurrentEntityObject(ProjectID).TotalDownloaded + totalInvoices < WebScrapingLimit || totalInvoices < WebScrapingLimit;
+            return ScrapingControlBAL.GetCurrentEntityObject(ProjectID).TotalDownloaded + totalInvoices < WebScrapingLimit && totalInvoices < WebScrapingLimit;
         }
 
         public int GetWebScrapingLimit()
@@ -843,20 +847,22 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         }
 
         /// <summary>
-        /// Reruns the process until its output no longer signals an expired or foreign session,
-        /// deleting the cookie before each retry. There is no retry limit.
+        /// Reruns the process when its output signals an expired or foreign session, deleting
+        /// the cookie before the retry. Only one retry is made after the cookie is deleted.
         /// </summary>
         private string RunProcess(PhpProcess phpProcess, DownloadInfo downloadInfo, bool canceled, int timeInMinutes)
         {
             string downloadResult;
+            bool cookieDeleted = false;
             while (true)
             {
                 downloadResult = phpProcess.RunProcess(downloadInfo, false, canceled, timeInMinutes);
-                if (!HasTheCookieExpired(downloadResult, downloadInfo.Rfc))
+                if (cookieDeleted || !HasTheCookieExpired(downloadResult, downloadInfo.Rfc))
                 {
                     break;
                 }
                 DeleteCookie(downloadInfo.Rfc);
+                cookieDeleted = true;
             }
             // The output is trimmed so the checks that follow see no surrounding whitespace.
             downloadResult = downloadResult?.Trim();
@@ -869,14 +875,16 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         private string RunProcess(PhpProcess phpProcess, string uuidParameters, string companyRfc, int timeInMinutes)
         {
             string downloadResult;
+            bool cookieDeleted = false;
             while (true)
             {
                 downloadResult = phpProcess.RunProcess(uuidParameters, timeInMinutes);
-                if (!HasTheCookieExpired(downloadResult, companyRfc))
+                if (cookieDeleted || !HasTheCookieExpired(downloadResult, companyRfc))
                 {
                     break;
                 }
                 DeleteCookie(companyRfc);
+                cookieDeleted = true;
             }
             downloadResult = downloadResult?.Trim();
             return downloadResult;
@@ -940,12 +948,14 @@ namespace SATProcessCore.BusinessLayer.WebScraping
             if (onlyDownloaded)
             {
                 Regex totalXmls = new Regex(@"TOTAL DOWNLOADED:\s?([0-9]+)");
-                return Convert.ToInt32(totalXmls.Match(downloadResult)?.Groups[1]?.Value ?? "0");
+                Match match = totalXmls.Match(downloadResult);
+                return match.Success ? Convert.ToInt32(match.Groups[1].Value) : 0;
             }
             else
             {
                 Regex totalXmls = new Regex(@"TOTAL FOUND:\s?([0-9]+)");
-                return Convert.ToInt32(totalXmls.Match(downloadResult)?.Groups[1]?.Value ?? "0");
+                Match match = totalXmls.Match(downloadResult);
+                return match.Success ? Convert.ToInt32(match.Groups[1].Value) : 0;
             }
         }
 
