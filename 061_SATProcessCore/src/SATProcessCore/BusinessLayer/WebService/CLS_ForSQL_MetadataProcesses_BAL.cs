@@ -269,6 +269,7 @@ namespace SATProcessCore.BusinessLayer.WebService
                         satRequest.NumeroCFDIs = -1;
                         satRequest.EstatusAuditaNET = SolicitudSAT.Status.DivisionMaximaAlcanzada;
                         satRequest.Id = SATRequestBAL.Save(satRequest);
+                        requests.Add(satRequest);
                     }
 
                     // This check depends on the status set just above. A request at the maximum
@@ -459,7 +460,7 @@ namespace SATProcessCore.BusinessLayer.WebService
                     //Se debe de calcular con base al número de documentos obtenidos divido el máximo permitido por paquete = número de divisiones. 
                     var resultDivision = (double)verification.NumeroCFDIs / MetadataPackageLimit;
                     var resultModulus = Math.IEEERemainder(verification.NumeroCFDIs, MetadataPackageLimit);
-                    numberOfDivisions = Convert.ToInt32(resultDivision) + (resultModulus == 0 ? 0 : 1);
+                    numberOfDivisions = Convert.ToInt32(Math.Floor(resultDivision)) + (resultModulus == 0 ? 0 : 1);
                 }
                 else
                 {
@@ -540,6 +541,8 @@ namespace SATProcessCore.BusinessLayer.WebService
                     ImportProducts = satRequest.ImportProducts,
                     ImportSuplierProduct = satRequest.ImportSuplierProduct,
                     ImportSuppliers = satRequest.ImportSuppliers,
+                    ProjectId = satRequest.ProjectId,
+                    Padre = satRequest.IdSolicitud,
                     NivelDivision = satRequest.NivelDivision + 1
                 };
             }
