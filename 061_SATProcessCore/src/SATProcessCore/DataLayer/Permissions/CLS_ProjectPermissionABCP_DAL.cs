@@ -47,16 +47,18 @@ namespace SATProcessCore.DataLayer.Permissions
 
         public Project GetProjectById(int projectId, string sourceData = "")
         {
-            // Can return null when the lookup fails, and then Projects is dereferenced on a null
-            // reference.
+            // Can return null when the lookup fails, and then no project is returned.
             var permission = GetFromWebService(gUsuario.Iniciales, projectId);
-            return permission.Projects.Find(x => x.Id == projectId);
+            return permission?.Projects.Find(x => x.Id == projectId);
         }
 
         public DataTable GetTableProjects(string userInitials, string sourceData = "")
         {
             var result = ProjectTable.GetStructure();
-            foreach (var project in GetByUserInitials(userInitials, sourceData).Projects)
+            var permission = GetByUserInitials(userInitials, sourceData);
+            if (permission == null)
+                return result;
+            foreach (var project in permission.Projects)
             {
                 // Skips duplicate project ids so that each project appears in the table only once.
                 if (result.Select($"PROJECTID = {project.Id}").Length == 0)
