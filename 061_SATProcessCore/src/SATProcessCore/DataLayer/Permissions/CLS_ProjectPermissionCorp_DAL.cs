@@ -215,8 +215,13 @@ namespace SATProcessCore.DataLayer.Permissions
             {
                 lock (LockObject)
                 {
-                    // Throws when no row matches, because Rows[0] is read without a check.
+                    // Returns null when no row matches.
                     DataTable result = SqlHelper.ExecuteDatatable($"SELECT * FROM DBPROJECTS WHERE PROJECTID={projectId}", CONFIG_CORP.DbConsoftConnectionString, 999);
+
+                    if (result == null || result.Rows.Count == 0)
+                    {
+                        return null;
+                    }
 
                     var project = new CLS_Project().GetEntityObjectDecrypt(result.Rows[0]);
 
