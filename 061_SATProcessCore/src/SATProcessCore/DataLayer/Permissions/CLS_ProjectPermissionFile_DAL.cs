@@ -46,7 +46,7 @@ namespace SATProcessCore.DataLayer.Permissions
                 {
                     // A file name passed to any method replaces the stored path for every later
                     // call on this instance.
-                    PermissionsFileName = fileName;
+                    PermissionsFileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName);
                 }
                 if (!File.Exists(PermissionsFileName))
                 {
@@ -55,8 +55,7 @@ namespace SATProcessCore.DataLayer.Permissions
                     Save(DEFAULT_PERMISSION);
                 }
 
-                // GetFromFile returns null on any failure, and that null then makes the filtering
-                // fail.
+                // GetFromFile throws on any failure, so the filtering is not reached.
                 ProjectPermission permission = GetFromFile(PermissionsFileName);
 
                 return RemoveProjectsWithOutConnection(permission);
@@ -73,7 +72,7 @@ namespace SATProcessCore.DataLayer.Permissions
             {
                 if (!string.IsNullOrEmpty(fileName))
                 {
-                    PermissionsFileName = fileName;
+                    PermissionsFileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName);
                 }
                 if (!File.Exists(PermissionsFileName))
                 {
@@ -148,7 +147,7 @@ namespace SATProcessCore.DataLayer.Permissions
             {
                 if (!string.IsNullOrEmpty(fileName))
                 {
-                    PermissionsFileName = fileName;
+                    PermissionsFileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName);
                 }
                 // When the file name is absolute, Path.Combine returns it unchanged.
                 var projectFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, PermissionsFileName);
@@ -172,7 +171,7 @@ namespace SATProcessCore.DataLayer.Permissions
             {
                 if (!string.IsNullOrEmpty(fileName))
                 {
-                    PermissionsFileName = fileName;
+                    PermissionsFileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName);
                 }
 
                 ProjectPermission permission = GetFromFile(PermissionsFileName);
@@ -300,8 +299,8 @@ namespace SATProcessCore.DataLayer.Permissions
             }
             catch (Exception)
             {
-                // A missing file or invalid XML returns null instead of throwing.
-                return null;
+                // A missing file or invalid XML is passed on to the caller.
+                throw;
             }
         }
 
