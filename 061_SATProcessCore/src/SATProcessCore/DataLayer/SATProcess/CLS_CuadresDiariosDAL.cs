@@ -339,7 +339,7 @@ namespace SATProcessCore.DataLayer.SATProcess
                 // Only the row with the lowest NUM_DOC per date is joined, so duplicate rows for
                 // one day never multiply the output.
                 sb.Append($"           ROW_NUMBER() OVER(PARTITION BY Fecha ORDER BY NUM_DOC) AS Row_Num  ");
-                sb.Append($"    FROM {TableName} ");
+                sb.Append($"    FROM {TableName} WHERE NUM_DOC > 0 ");
                 sb.Append($") SELECT f.Fecha,  ");
                 sb.Append($"  COALESCE(c.EmitidasMeta, 0) AS EmitidasMeta,   ");
                 sb.Append($"  COALESCE(c.RecibidasMeta, 0) AS RecibidasMeta,   ");
