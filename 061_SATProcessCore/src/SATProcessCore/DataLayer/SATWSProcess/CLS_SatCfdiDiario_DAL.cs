@@ -1227,7 +1227,10 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                 Int32 diasdelmes = 0;
                 // con aux se inicia desde el 1 de octubre del año anterior
                 if (aux)
+                {
                     _fecha = new DateTime(anioinicio - 1, 10, 1);
+                    diasdelmes = (new DateTime(anioinicio, 1, 1) - _fecha).Days;
+                }
                 else
                     _fecha = new DateTime(anioinicio, 1, 1);
 
