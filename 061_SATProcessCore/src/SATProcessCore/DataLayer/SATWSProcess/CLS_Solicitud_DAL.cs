@@ -823,9 +823,9 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     List<CLS_SolicitudInfo> Result = new List<CLS_SolicitudInfo>();
                     LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA MaestraDAL = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = builderConneccion };
                     var strHeaderSolicitudUsuario = MaestraDAL.GetHeaderTableName(BookName);
-                    // The emptiness check tests this instance's HeaderTableName, while the query
-                    // uses the table looked up through builderConneccion.
-                    if (!string.IsNullOrEmpty(HeaderTableName)) {
+                    // The emptiness check and the query both use the table looked up through
+                    // builderConneccion.
+                    if (!string.IsNullOrEmpty(strHeaderSolicitudUsuario)) {
                         // Dates are written as yyyy/MM/dd. A request counts only when it starts on
                         // or after the first day and its FechaFinal is before the first day of the
                         // next month.
@@ -1326,10 +1326,9 @@ namespace SATProcessCore.DataLayer.SATWSProcess
 
 
                     LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA MaestraDAL = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA { ConnectionString = ConnectionString };
-                    // This assignment replaces the instance's HeaderTableName with the table from
-                    // the project's database. Every later call on this instance that uses the
-                    // field queries that table.
-                    HeaderTableName = MaestraDAL.GetHeaderTableName(BookName);
+                    // This local HeaderTableName holds the table from the project's database and
+                    // shadows the field, so the instance's HeaderTableName is left as it was.
+                    var HeaderTableName = MaestraDAL.GetHeaderTableName(BookName);
                     var SolicitudUsuario = MaestraDAL.GetHeaderTableName("SolicitudUsuario");
                     List<CLS_SolicitudInfo> Result = new List<CLS_SolicitudInfo>();
                     StringBuilder strQuery = new StringBuilder();
@@ -1567,7 +1566,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
 
                     // The number of rows returned is the count of divisions recorded under the
                     // request's internal id.
-                    DataTable dt = SqlHelper.ExecuteDatatable("SELECT * FROM " + HeaderTableName + " WHERE NUM_DOC > 0 AND (Padre IS NOT NULL OR Padre <> '') AND IdSolicitudUsuario = '" + EscapeSql(SolicitudInfoSAT.IdSolicitudUsuario) + "'", ConnectionString, 999);
+                    DataTable dt = SqlHelper.ExecuteDatatable("SELECT * FROM " + HeaderTableName + " WHERE NUM_DOC > 0 AND (Padre IS NOT NULL AND Padre <> '') AND IdSolicitudUsuario = '" + EscapeSql(SolicitudInfoSAT.IdSolicitudUsuario) + "'", ConnectionString, 999);
                     if (dt == null || dt.Rows.Count <= 0)
                         return 0;
 
@@ -1831,7 +1830,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     strQuery.AppendLine("");
                     // MAX over no rows yields NULL, which arrives as DBNull and is returned as 0.
                     strQuery.AppendLine("SELECT @SPLIT = MAX(NivelDivision) FROM " + HeaderTableName);
-                    strQuery.AppendLine("WHERE NUM_DOC > 0 AND (Padre IS NOT NULL OR Padre <> '') AND IdSolicitudUsuario = '" + EscapeSql(satRequest.IdSolicitudUsuario) + "'");
+                    strQuery.AppendLine("WHERE NUM_DOC > 0 AND (Padre IS NOT NULL AND Padre <> '') AND IdSolicitudUsuario = '" + EscapeSql(satRequest.IdSolicitudUsuario) + "'");
                     strQuery.AppendLine("");
                     strQuery.AppendLine("SELECT @SPLIT");
                     object objResult = SqlHelper.ExecuteScalar(strQuery.ToString(), ConnectionString, 999);
