@@ -136,9 +136,8 @@ namespace SATProcessCore.DataLayer.SatCFDIDiario
                     cantidadTotal += Convert.ToInt32(row["Cantidad"]);
                 }
 
-                // Integer division drops the fraction before the result becomes a double, so 10
-                // over 4 rows gives 2, not 2.5.
-                return (cantidadTotal / totalRegistros);
+                // The sum is converted to double before dividing, so 10 over 4 rows gives 2.5.
+                return ((double)cantidadTotal / totalRegistros);
             }
 
             return 0;
@@ -158,9 +157,9 @@ namespace SATProcessCore.DataLayer.SatCFDIDiario
                     cantidadTotal += Convert.ToInt32(row["Cantidad"]);
                 }
 
-                // Integer division, so the result is truncated in the same way as the issued
+                // Divided as double, so the fraction is kept in the same way as the issued
                 // average.
-                return (cantidadTotal / totalRegistros);
+                return ((double)cantidadTotal / totalRegistros);
             }
 
             return 0;
