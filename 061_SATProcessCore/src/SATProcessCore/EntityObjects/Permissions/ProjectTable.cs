@@ -10,19 +10,18 @@ namespace SATProcessCore.EntityObjects.Permissions
         private static DataTable TABLE_PROJECTS;
         public static DataTable GetStructure()
         {
-            // Built once and then reused, so every caller gets the same instance.
+            // The layout is built once and then reused as a template for every caller.
             if (TABLE_PROJECTS == null)
             {
-                TABLE_PROJECTS = new DataTable();
-                TABLE_PROJECTS.Columns.Add(new DataColumn("PROJECTID"));
-                TABLE_PROJECTS.Columns.Add(new DataColumn("PROJECTNAME"));
-                TABLE_PROJECTS.Columns.Add(new DataColumn("ConnectionString"));
+                DataTable table = new DataTable();
+                table.Columns.Add(new DataColumn("PROJECTID"));
+                table.Columns.Add(new DataColumn("PROJECTNAME"));
+                table.Columns.Add(new DataColumn("ConnectionString"));
+                TABLE_PROJECTS = table;
             }
 
-            // Rows are cleared on every call, which also empties a table an earlier caller still
-            // holds.
-            TABLE_PROJECTS.Rows.Clear();
-            return TABLE_PROJECTS;
+            // Each call returns its own empty copy of the layout.
+            return TABLE_PROJECTS.Clone();
         }
     }
 }
