@@ -98,7 +98,9 @@ namespace SATProcessCore.EntityObjects.SATWSProcess
                 foreach (String Line in Lines)
                 {
                     // An empty field in the middle would be dropped too and shift every later
-                    // index; a short line throws and stops the whole restore.
+                    // index; a short or malformed line is skipped and the other lines are still read.
+                    try
+                    {
                     String[] Items = Line.Replace(Environment.NewLine, "").Split(Separator, StringSplitOptions.RemoveEmptyEntries);
 
                     MetadataStatus Status = new MetadataStatus
@@ -114,6 +116,11 @@ namespace SATProcessCore.EntityObjects.SATWSProcess
                     };
 
                     Statuses.Add(Status);
+                    }
+                    catch (Exception ex)
+                    {
+                        Console.WriteLine("RestoreStatus: " + ex.Message);
+                    }
                 }
 
                 foreach (CLS_SolicitudInfo Request in Requests)
