@@ -23,10 +23,9 @@ namespace SATProcessCore.Global
         private static Dictionary<int, ProjectSettings> _ProjectsMonitored = new Dictionary<int, ProjectSettings>();
         public static int ServicePort { get; set; }
         /// <summary>
-        /// The local time is marked as UTC without converting it, so the stored value is off by the
-        /// machine's UTC offset.
+        /// The local time at which the service started, marked as local.
         /// </summary>
-        public static DateTime ServiceStartDate { get; set; } = DateTime.SpecifyKind(DateTime.Now, DateTimeKind.Utc);
+        public static DateTime ServiceStartDate { get; set; } = DateTime.Now;
         public static string ServiceHostName { get; set; }
         public static string ServiceUserInitials { get; set; }
         public static string ServiceUser { get; set; }
