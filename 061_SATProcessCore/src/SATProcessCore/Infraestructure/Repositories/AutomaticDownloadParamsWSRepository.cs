@@ -46,10 +46,14 @@ namespace SATProcessCore.Infraestructure.Repositories
             }
             finally
             {
-                // Only an opened channel is closed here. A faulted channel is left as it is.
+                // Only an opened channel is closed here. A faulted channel is aborted.
                 if (client != null && client.State == CommunicationState.Opened)
                 {
                     client.Close();
+                }
+                else if (client != null && client.State == CommunicationState.Faulted)
+                {
+                    client.Abort();
                 }
             }
         }
