@@ -88,9 +88,9 @@ namespace SATProcessWinForm.Controls
                         }
                         break;
                     case eDocumentType.DiotPorPeriodo:
-                        // The text passes when its trimmed form contains at least one digit. For
+                        // The text passes when its trimmed form holds only numbers separated by ";". For
                         // example, "2021;2022" and "2021" both pass.
-                        var matchList = System.Text.RegularExpressions.Regex.IsMatch(EjercicioTextEdit.Text.Trim(), @"\d+;?");
+                        var matchList = System.Text.RegularExpressions.Regex.IsMatch(EjercicioTextEdit.Text.Trim(), @"^\d+(\s*;\s*\d+)*\s*;?$");
 
                         // This emptiness check runs before the digit check, so blank input gets
                         // the "add the year" message and not the numeric one.
