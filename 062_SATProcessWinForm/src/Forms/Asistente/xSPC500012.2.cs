@@ -329,8 +329,9 @@ namespace SATProcessWinForm.Forms.Asistente
         {
             try
             {
-                // Events are switched off here and only turned back on by the ERROR callback or by
-                // other handlers. The user list is fetched only while the combo is empty.
+                // Events are switched off here and turned back on once the users are loaded, by
+                // the ERROR callback, or right away when the list is already filled. The user list
+                // is fetched only while the combo is empty.
                 if (bEnableEvents)
                 {
                     bEnableEvents = false;
@@ -338,6 +339,10 @@ namespace SATProcessWinForm.Forms.Asistente
                     if (WindowsUserComboBoxEdit.Properties.Items.Count <= 0)
                     {
                         _CallBack.RunMethod(new Thread(LoadUsersWindows));
+                    }
+                    else
+                    {
+                        bEnableEvents = true;
                     }
 
                 }
@@ -491,6 +496,7 @@ namespace SATProcessWinForm.Forms.Asistente
                             // replaces the list instead of adding the same names twice.
                             WindowsUserComboBoxEdit.Properties.Items.Clear();
                             WindowsUserComboBoxEdit.Properties.Items.AddRange(UsersNames);
+                            bEnableEvents = true;
                             
                             break;
                         }
