@@ -39,13 +39,15 @@ namespace SATProcessWinForm.Forms.Asistente
         {
             int ProjectId = 0;
             string ProjectName = string.Empty;
+            string currentsystemconnectionstring = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
             try
             {
-                string currentsystemconnectionstring = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
                 IPermissions instance = CLS_ProjectPermissionFactory_BAL.GetPermissionsInstance();
                 string userpermissions = Path.Combine(ConfigurationInfo.InstallationPath, "Permisos.cfg");
                 foreach (Project project in instance.GetByUserInitials(LORVAVEX.EVRERA.GLOBAL.gUsuario.Iniciales, userpermissions).Projects)
                 {
+                    ProjectId = project.Id;
+                    ProjectName = project.Name;
                     CHKAuditaNET Instance = new CHKAuditaNET()
                     {
                         EBookConnectionString = project.EbookConnectionString,
@@ -68,6 +70,10 @@ namespace SATProcessWinForm.Forms.Asistente
             catch (Exception ex)
             {
                 throw new Exception(string.Format("RunCHKPerConfiguredProject:\r\n\r\nError en Projecto {0} con ID {1}\r\n\r\n{2}", ProjectName, ProjectId.ToString(), ex.Message), ex);
+            }
+            finally
+            {
+                LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = currentsystemconnectionstring;
             }
         }
 
@@ -224,6 +230,7 @@ namespace SATProcessWinForm.Forms.Asistente
 
                 bool Result = VerifyChangesInProjects();
                 DateTime Today = DateTime.Now;
+                bool Saved = true;
                 CLS_StandardSchedulingDocument Instance = new CLS_StandardSchedulingDocument(new CLS_SchedulingDocument_BAL(""), new CLS_SchedulingCompanies_BAL(""), "");
 
                 foreach (CLS_DocumentType_Info iDocument in ListDocumentTypes)
@@ -322,13 +329,21 @@ namespace SATProcessWinForm.Forms.Asistente
                                     }
                                 }
                             }
-                            catch { }
+                            catch (Exception ex)
+                            {
+                                Saved = false;
+                                _CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = "SaveDocumentTypes: " + ex.Message });
+                            }
                         }
                     }
-                    catch { }
+                    catch (Exception ex)
+                    {
+                        Saved = false;
+                        _CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = "SaveDocumentTypes: " + ex.Message });
+                    }
                 }
 
-                return true;
+                return Saved;
             }
             catch (Exception ex)
             {
@@ -583,6 +598,9 @@ namespace SATProcessWinForm.Forms.Asistente
             }
             catch
             {
+                project.fiel = false;
+                project.ciec = false;
+                project.path = false;
             }
         }
 
