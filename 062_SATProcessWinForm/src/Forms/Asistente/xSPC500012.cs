@@ -495,6 +495,7 @@ namespace SATProcessWinForm.Forms.Asistente
                         ProjectsToDelete.RemoveAll(x => x.Id == currentSelected.Id);
                     }
                 }
+                f.Dispose();
                 ProjectsGridControl.RefreshDataSource();
             }
             catch (Exception ex)
