@@ -1121,7 +1121,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                 bool VerifyBoolValidateDates = DocumentTypeInfo.DocumentKey.Equals("CD_METADATOS", StringComparison.CurrentCultureIgnoreCase);
 
                 // The complete-month rule applies only to metadata. The auto-fill checkbox itself
-                // is shown only for CFDI, in SelectedDocumentType.
+                // is shown only for metadata, in SelectedDocumentType.
                 if (VerifyBoolValidateDates && autoFilledCheckEdit.Checked)
                 {
                     // Counts whole days from the start to one second after the end. A range
@@ -1176,20 +1176,25 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                                 MssgDet = "Abriendo los meses cerrados del rango solicitado..."
                             });
                             // Reopens months grouped by their start date. For each group it calls
-                            // OpenMonth for the first entry and updates only that entry's closed
-                            // flag.
+                            // OpenMonth for every entry and updates that entry's closed flag.
                             foreach (IGrouping<DateTime, CLS_ProjectSolicitud_Info> DateGroup in ClosedMonthProject.GroupBy(x => x.startDate))
                             {
-                                try
+                                foreach (CLS_ProjectSolicitud_Info Item in DateGroup)
                                 {
-                                    var First = DateGroup.First();
-                                    CLS_ImportIncidents_BAL ImportIncidentsBAL = new CLS_ImportIncidents_BAL(First.project.EbookConnectionString);
-                                    bool IsOpenMonth = ImportIncidentsBAL.OpenMonth(First.startDate.Month, First.startDate.Year, First.project.Id);
-                                    First.isClosedMonth = !IsOpenMonth;
-                                }
-                                catch
-                                {
-
+                                    try
+                                    {
+                                        CLS_ImportIncidents_BAL ImportIncidentsBAL = new CLS_ImportIncidents_BAL(Item.project.EbookConnectionString);
+                                        bool IsOpenMonth = ImportIncidentsBAL.OpenMonth(Item.startDate.Month, Item.startDate.Year, Item.project.Id);
+                                        Item.isClosedMonth = !IsOpenMonth;
+                                    }
+                                    catch (Exception error)
+                                    {
+                                        CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                                        {
+                                            StepCustom = "ERROR",
+                                            MssgError = string.Format("No se pudo reabrir el mes {0}/{1} de {2}: {3}", Item.startDate.Month, Item.startDate.Year, Item.project.Name, error.Message)
+                                        });
+                                    }
                                 }
                             }
                         }
@@ -1641,8 +1646,8 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                     // Template fields and the auto-fill option apply only to one-time downloads.
                     if (DocumentTypeInfo != null && !DownloadTypeComboBoxEdit.Text.Equals("Recurrente"))
                     {
-                        // The missing-CFDI option is offered only for CFDI.
-                        if ((eDocumentType)Enum.Parse(typeof(eDocumentType), DocumentTypeInfo.DocumentKey, true) == eDocumentType.CD_CFDI)
+                        // The missing-CFDI option is offered only for metadata.
+                        if (DocumentTypeInfo.DocumentKey.Equals("CD_METADATOS", StringComparison.CurrentCultureIgnoreCase))
                         {
                             autoFilledLayoutControlItem.Visibility = LayoutVisibility.Always;
                         }
