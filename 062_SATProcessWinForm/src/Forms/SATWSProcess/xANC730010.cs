@@ -130,11 +130,11 @@ namespace SATProcessWinForm.Forms.SATWSProcess
             {
                 ReintentRequest();
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                // Exceptions from the retry are rethrown to the click handler with no message box
-                // here. The display has already been refreshed by ReintentRequest's finally block.
-                throw;
+                // Exceptions from the retry are shown in a message box here. The display has
+                // already been refreshed by ReintentRequest's finally block.
+                MessageBox.Show("ReintentButtonItem_ItemClick: " + ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
         #region Auxiliar methods
