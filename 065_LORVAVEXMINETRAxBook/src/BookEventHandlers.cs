@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Text.RegularExpressions;
 using Microsoft.VisualBasic.CompilerServices;
 
 
@@ -94,10 +95,9 @@ namespace LORVAVEX.MINETRA.xBook
                             if(capturando)
                             {
                                 token += caracter;
-                                // Any "*" or "{" inside a detail discards it, so only "{text}"
+                                // A "*" or a second "{" inside a detail discards it, so only "{text}"
                                 // with no inner marker survives.
-                                if(Operators.CompareString(caracter, "*", false) == 0 || Operators.CompareString(caracter, "{", false)
-                                    == 0 || (Operators.CompareString(caracter, "{", false) == 0 && Operators.CompareString(token,
+                                if(Operators.CompareString(caracter, "*", false) == 0 || (Operators.CompareString(caracter, "{", false) == 0 && Operators.CompareString(token,
                                     "{", false) != 0))
                                 {
                                     capturando = false;
@@ -131,15 +131,15 @@ namespace LORVAVEX.MINETRA.xBook
                             detalles[j] = detalles[j].Replace("}", string.Empty);
                         }
                         nombres = nombres.Trim();
-                        // Consecutive spaces yield empty words, which pass the marker test and are
-                        // added to the references as empty strings.
+                        // Consecutive spaces yield empty words, which are skipped and not added to
+                        // the references.
                         string[] palabras = nombres.Split(new char[]
                         {
                     ' '
                         });
                         foreach (string palabra in palabras)
                         {
-                            if(!palabra.Contains("*") && !palabra.Contains("{") && !palabra.Contains("}"))
+                            if(palabra.Trim().Length > 0 && !palabra.Contains("*") && !palabra.Contains("{") && !palabra.Contains("}"))
                             {
                                 referencias.Add(palabra.Trim());
                             }
@@ -147,10 +147,10 @@ namespace LORVAVEX.MINETRA.xBook
                         int ultimaReferencia = referencias.Count - 1;
                         for (int k = 0; k <= ultimaReferencia; k++)
                         {
-                            // Removing each plain word from the whole string also removes it where
-                            // it appears inside longer words. Whatever remains, such as stray
+                            // Each plain word is removed from the string only where it stands as a
+                            // whole word. Whatever remains, such as stray
                             // marker fragments, becomes the leftover names entry.
-                            nombres = nombres.Replace(referencias[k], string.Empty);
+                            nombres = Regex.Replace(nombres, @"(?<!\S)" + Regex.Escape(referencias[k]) + @"(?!\S)", string.Empty);
                             referencias[k] = referencias[k];
                         }
                         // The leftover key is added only when something non-blank remains, so
