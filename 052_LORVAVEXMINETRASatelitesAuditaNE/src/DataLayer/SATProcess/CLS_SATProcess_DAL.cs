@@ -2406,12 +2406,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                                             + string.Format("  IF @@TRANCOUNT>0 ROLLBACK {0}", "\n")
                                             + string.Format("END CATCH {0}", "\n");
 
-                // Uses the ConnectionString property. Errors are swallowed, so callers get no
-                // signal that the update failed.
+                // Uses the ConnectionString property. Errors are passed on to the caller.
                 SqlHelper.ExecuteNonQuery(queryString, ConnectionString);
             }
-            catch 
+            catch (Exception ex)
             {
+                throw new Exception(string.Format("UpdatagMaestraCancelado: {0}", ex.Message));
             }
         }
 
