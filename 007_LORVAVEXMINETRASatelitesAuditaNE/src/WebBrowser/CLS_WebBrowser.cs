@@ -10,13 +10,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
         public string Description { set; get; }
     }
     /// <summary>
-    /// Owns a WebBrowser, either created hidden or supplied by the caller. It is disposed when the
-    /// process finishes in either case.
+    /// Owns a WebBrowser, either created hidden or supplied by the caller. A hidden one is disposed
+    /// when the process finishes; the caller's one is left to the caller.
     /// </summary>
     public abstract class CLS_WebBrowser
     {
         #region Variables
         protected System.Windows.Forms.WebBrowser HideWebBrowser;       
+        private readonly bool OwnsWebBrowser;
         #endregion
 
         #region Events
@@ -59,6 +60,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
             {
                 ScriptErrorsSuppressed = true,
             };
+            OwnsWebBrowser = true;
             // The handler is attached in the base constructor, so the derived override runs before
             // the derived constructor body.
             HideWebBrowser.DocumentCompleted += SATWebBrowser_DocumentCompleted;
@@ -75,15 +77,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.WebBrowser
         protected abstract void SATWebBrowser_DocumentCompleted(object sender, WebBrowserDocumentCompletedEventArgs e);
 
         /// <summary>
-        /// Marks the process finished, raises OnFinished and then disposes the browser. Anything
-        /// that touches the document after this call fails.
+        /// Marks the process finished, raises OnFinished and then disposes the browser created here.
+        /// Anything that touches its document after this call fails.
         /// </summary>
         protected virtual void ProcessFinished()
         {
             IsFinished = true;
             OnFinished?.Invoke(this, new EventArgs());
-            // A caller-supplied control is disposed too, so it cannot be reused after finishing.
-            this.HideWebBrowser.Dispose();
+            // A caller-supplied control is not disposed; only this instance's handler is removed.
+            if (OwnsWebBrowser)
+                this.HideWebBrowser.Dispose();
+            else
+                this.HideWebBrowser.DocumentCompleted -= SATWebBrowser_DocumentCompleted;
         }
         protected virtual void ProcessError(string Error)
         {
