@@ -495,8 +495,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     // becomes -57. The lookup by number filters on num_doc > 0, so it no longer
                     // finds the row. Calling this twice with the same id does nothing the second
                     // time, because nothing matches the positive value any more.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};",
-                        HeaderTableName, id), ConnectionString));
+                    return SqlHelper.ExecuteNonQuery(string.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1};",
+                        HeaderTableName, id), ConnectionString);
                 }
 
                 return int.MinValue;
@@ -523,7 +523,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                 {
                     // Removes every row, soft-deleted ones included. Nothing is kept for undo the
                     // way Delete keeps negated rows.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(string.Format("DELETE FROM {0};",HeaderTableName), ConnectionString));
+                    return SqlHelper.ExecuteNonQuery(string.Format("DELETE FROM {0};",HeaderTableName), ConnectionString);
                 }
 
                 return int.MinValue;
