@@ -405,9 +405,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 {
                     string query = String.Format("DELETE FROM {0};", HeaderTableName);
 
-                    // A DELETE returns no scalar, and Convert.ToInt32(null) gives 0, so callers
-                    // receive 0 here rather than a row count.
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(query, ConnectionString));
+                    // ExecuteNonQuery gives the number of rows deleted.
+                    return SqlHelper.ExecuteNonQuery(query, ConnectionString);
                 }
 
                 // Int32.MinValue signals that the header table name is unknown and nothing was

@@ -396,7 +396,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 if (!String.IsNullOrEmpty(this.HeaderTableName))
                 {
                     string query = string.Format("DELETE FROM {0};", this.HeaderTableName);
-                    return Convert.ToInt32(SqlHelper.ExecuteScalar(query, this.ConnectionString));
+                    return SqlHelper.ExecuteNonQuery(query, this.ConnectionString);
                 }
                 return int.MinValue;
             }
