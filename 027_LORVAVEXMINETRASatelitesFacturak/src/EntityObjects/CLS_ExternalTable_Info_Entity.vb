@@ -174,30 +174,32 @@ Public Class CLS_ExternalTable_Info
 
             End If
 
-            Dim xml As String = Serialize(encoding)
+            Try
+                Dim xml As String = Serialize(encoding)
 
-            ' The file is always written as UTF-8. The encoding argument only reaches the
-            ' XmlWriter settings in Serialize.
-            sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
-            ' WriteLine adds a line break after the XML document.
-            sw.WriteLine(xml)
-            sw.Close()
+                ' The file is written in the same encoding that Serialize declares and LoadFromFile
+                ' reads.
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
+                ' WriteLine adds a line break after the XML document.
+                sw.WriteLine(xml)
+                sw.Close()
+            Finally
+                ' The live items were changed in place above, so they are decrypted again to give the
+                ' caller back plain values, also when writing failed. This list of fields must stay
+                ' the same as the one above and the one in LoadFromFile.
+                If ServerConfig IsNot Nothing Then
+                    For Each item As CLS_ExternalTable_InfoServerConfig In ServerConfig
+                        If item IsNot Nothing Then
+                            item.Server = CLS_Encryption.Decrypt(item.Server)
+                            item.UserName = CLS_Encryption.Decrypt(item.UserName)
+                            item.Password = CLS_Encryption.Decrypt(item.Password)
+                            item.DataBaseName = CLS_Encryption.Decrypt(item.DataBaseName)
+                            item.TableName = CLS_Encryption.Decrypt(item.TableName)
+                        End If
+                    Next
 
-            ' The live items were changed in place above, so they are decrypted again to give the
-            ' caller back plain values. This list of fields must stay the same as the one above
-            ' and the one in LoadFromFile.
-            If ServerConfig IsNot Nothing Then
-                For Each item As CLS_ExternalTable_InfoServerConfig In ServerConfig
-                    If item IsNot Nothing Then
-                        item.Server = CLS_Encryption.Decrypt(item.Server)
-                        item.UserName = CLS_Encryption.Decrypt(item.UserName)
-                        item.Password = CLS_Encryption.Decrypt(item.Password)
-                        item.DataBaseName = CLS_Encryption.Decrypt(item.DataBaseName)
-                        item.TableName = CLS_Encryption.Decrypt(item.TableName)
-                    End If
-                Next
-
-            End If
+                End If
+            End Try
         Finally
             If sw IsNot Nothing Then sw.Dispose()
         End Try
