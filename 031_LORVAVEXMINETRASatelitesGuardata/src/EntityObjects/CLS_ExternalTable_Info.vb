@@ -144,8 +144,7 @@ Public Class CLS_ExternalTable_Info
 
     ''' <summary>
     ''' The connection fields are encrypted in place, the XML is written, then they are decrypted
-    ''' back so the instance stays usable. If serializing or writing throws in between, the entries
-    ''' keep their encrypted values.
+    ''' back so the instance stays usable, also when serializing or writing throws in between.
     ''' </summary>
     Public Overridable Sub SaveToFile(fileName As String, encoding As Encoding)
         Dim streamWriter As StreamWriter = Nothing
@@ -164,26 +163,27 @@ Public Class CLS_ExternalTable_Info
                 Next
             End If
 
-            Dim xmlString As String = Serialize(encoding)
-            ' An existing file is overwritten. The file itself is always UTF-8; the encoding
-            ' argument affects only the XML that Serialize produces.
-            streamWriter = New StreamWriter(fileName, False, System.Text.Encoding.UTF8)
-            streamWriter.WriteLine(xmlString)
-            streamWriter.Close()
-
-            If ServerConfig IsNot Nothing Then
-                For Each Reg In ServerConfig
-                    If Reg IsNot Nothing Then
-                        With Reg
-                            Reg.Server = CLS_Encryption.Decrypt(Reg.Server)
-                            Reg.UserName = CLS_Encryption.Decrypt(Reg.UserName)
-                            Reg.Password = CLS_Encryption.Decrypt(Reg.Password)
-                            Reg.DataBaseName = CLS_Encryption.Decrypt(Reg.DataBaseName)
-                            Reg.TableName = CLS_Encryption.Decrypt(Reg.TableName)
-                        End With
-                    End If
-                Next
-            End If
+            Try
+                Dim xmlString As String = Serialize(encoding)
+                ' An existing file is overwritten, in the encoding that Serialize declares.
+                streamWriter = New StreamWriter(fileName, False, encoding)
+                streamWriter.WriteLine(xmlString)
+                streamWriter.Close()
+            Finally
+                If ServerConfig IsNot Nothing Then
+                    For Each Reg In ServerConfig
+                        If Reg IsNot Nothing Then
+                            With Reg
+                                Reg.Server = CLS_Encryption.Decrypt(Reg.Server)
+                                Reg.UserName = CLS_Encryption.Decrypt(Reg.UserName)
+                                Reg.Password = CLS_Encryption.Decrypt(Reg.Password)
+                                Reg.DataBaseName = CLS_Encryption.Decrypt(Reg.DataBaseName)
+                                Reg.TableName = CLS_Encryption.Decrypt(Reg.TableName)
+                            End With
+                        End If
+                    Next
+                End If
+            End Try
         Finally
             If streamWriter IsNot Nothing Then streamWriter.Dispose()
         End Try
