@@ -55,6 +55,22 @@ namespace SATDownloaderCore.Tests
         }
 
         [Fact]
+        public void Fiel_DownloadLocal_TakesCertificateAndKeyFromTheRowOfThePassword()
+        {
+            Run("DELETE FROM Aud_FielTemporal");
+            Run("INSERT INTO Aud_FielTemporal (NUM_DOC, CVE_BLOQ, RFC, ClavePrivada) VALUES (3, 50, 'AAA010101AAA', 'clave-fiel')");
+            Run("INSERT INTO Aud_FielTemporal (NUM_DOC, CVE_BLOQ, RFC, ClavePrivada) VALUES (2, 51, 'AAA010101AAA', 'clave-anterior')");
+            Run("INSERT INTO dbFilesUploaded (Cve_Bloq, TipoSec, Campo, Enc_Det, [FileName], FileData) VALUES (50, 'E', 'RutaCertificado', 3, 'fiel.cer', @Data)", ("@Data", new byte[] { 1, 2, 3 }));
+            Run("INSERT INTO dbFilesUploaded (Cve_Bloq, TipoSec, Campo, Enc_Det, [FileName], FileData) VALUES (50, 'E', 'RutaKey', 3, 'fiel.key', @Data)", ("@Data", new byte[] { 4, 5 }));
+            Run("INSERT INTO dbFilesUploaded (Cve_Bloq, TipoSec, Campo, Enc_Det, [FileName], FileData) VALUES (51, 'E', 'RutaCertificado', 2, 'anterior.cer', @Data)", ("@Data", new byte[] { 9 }));
+
+            new Fiel(new SQLFunctions(_global)).DownloadLocal(_folder);
+
+            Assert.Equal("clave-fiel", File.ReadAllText(Path.Combine(_folder, "FIEL.pwd")));
+            Assert.Equal(new byte[] { 1, 2, 3 }, File.ReadAllBytes(Path.Combine(_folder, "FIEL.cer")));
+        }
+
+        [Fact]
         public void CancelledVerification_MarksTheCompanysCancelledInvoicesOfTheMetadataFile()
         {
             string cancelled = Guid.NewGuid().ToString().ToUpper();
