@@ -1139,7 +1139,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format(ex.Message));
+                throw new Exception(ex.Message);
             }
         }
         /// <summary>
@@ -1247,7 +1247,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format(ex.Message));
+                throw new Exception(ex.Message);
             }
         }
 
@@ -1422,7 +1422,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                throw new Exception(string.Format(ex.Message));
+                throw new Exception(ex.Message);
             }
         }
 
