@@ -57,7 +57,7 @@ Partial Public Class BookEventHandlers
                     End If
                     If capturando Then
                         token &= caracter
-                        If caracter = "*" OrElse caracter = "{" OrElse (caracter = "{" AndAlso token <> "{") Then
+                        If caracter = "*" OrElse (caracter = "{" AndAlso token <> "{") Then
                             capturando = False
                             token = String.Empty
                         End If
@@ -82,12 +82,12 @@ Partial Public Class BookEventHandlers
                 nombres = nombres.Trim()
                 Dim palabras As String() = nombres.Split(New Char() {" "c})
                 For Each palabra As String In palabras
-                    If Not palabra.Contains("*") AndAlso Not palabra.Contains("{") AndAlso Not palabra.Contains("}") Then
+                    If palabra.Trim().Length > 0 AndAlso Not palabra.Contains("*") AndAlso Not palabra.Contains("{") AndAlso Not palabra.Contains("}") Then
                         referencias.Add(palabra.Trim())
                     End If
                 Next
                 For k As Integer = 0 To referencias.Count - 1
-                    nombres = nombres.Replace(referencias(k), String.Empty)
+                    nombres = System.Text.RegularExpressions.Regex.Replace(nombres, "(?<!\S)" & System.Text.RegularExpressions.Regex.Escape(referencias(k)) & "(?!\S)", String.Empty)
                     referencias(k) = referencias(k)
                 Next
                 If Not String.IsNullOrEmpty(nombres.Trim()) Then
