@@ -122,10 +122,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                                         ? @"SOFTWARE\WOW6432Node\Microsoft\EdgeUpdate\Clients"
                                         : @"SOFTWARE\Microsoft\EdgeUpdate\Clients";
 
-            using (RegistryKey key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(view2ClientsKey))
+            using (RegistryKey key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(view2ClientsKey + @"\{F3017226-FE2A-4295-8BDF-00C3A9A7E4C5}"))
             {
-                // A Clients key with no subkeys counts as not installed.
-                if (key != null && key.GetSubKeyNames().Any())
+                // Only the runtime's own client key with a version value counts as installed.
+                if (key != null && !string.IsNullOrEmpty(key.GetValue("pv") as string))
                 {
                     return true;
                 }
@@ -241,6 +241,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
             }
             catch (Exception ex)
             {
+                MessageBox.Show("IsLoggin: " + ex.Message, "Ha ocurrido un error", MessageBoxButtons.OK);
                 return false;
             }
         }
@@ -356,7 +357,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                     System.Threading.Thread.Sleep(600);//Necesitamos la pausa
                 }
 
-                if (WebViewEdge.Source.AbsoluteUri.Contains("https://loginda.siat.sat.gob.mx/nidp/app"))
+                if (WebViewEdge.Source.Scheme == Uri.UriSchemeHttps && WebViewEdge.Source.Host == "loginda.siat.sat.gob.mx" && WebViewEdge.Source.AbsolutePath.StartsWith("/nidp/app", StringComparison.Ordinal)
+                    && !WebViewEdge.Source.AbsolutePath.StartsWith("/nidp/app/plogout", StringComparison.Ordinal))
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                     {
@@ -405,6 +407,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                     System.Threading.Thread.Sleep(800);
 
                     WebViewEdge.CoreWebView2.ExecuteScriptAsync("window.document.querySelector('.btn.blueButton').click();");
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                    {
+                        StepCustom = "HIDELOADING"
+                    });
                 }
 
                 //Visor General
@@ -416,6 +422,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                     System.Threading.Thread.Sleep(800);
 
                     WebViewEdge.CoreWebView2.ExecuteScriptAsync("window.document.querySelector('.btn.blueButton').click();");
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                    {
+                        StepCustom = "HIDELOADING"
+                    });
                 }
             }
             catch (Exception ex)
