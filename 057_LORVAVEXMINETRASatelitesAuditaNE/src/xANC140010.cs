@@ -261,6 +261,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                     MessageBox.Show("No se pudo cargar la e.firma almacenada. No se inició sesión.", this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 }
             }
+            // With a still valid session the viewer opens with no sign-in page, so the splash
+            // shown at start is hidden once a viewer page is reached.
+            if (string.Equals(source.Host, new Uri(Links.VisorRoot).Host, StringComparison.OrdinalIgnoreCase))
+            {
+                this.CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                {
+                    StepCustom = "HIDELOADING",
+                });
+            }
          }
 
         private void WebViewEdge_ContentLoading(object sender, CoreWebView2ContentLoadingEventArgs e)
