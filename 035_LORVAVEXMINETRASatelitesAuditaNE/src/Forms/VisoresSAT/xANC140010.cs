@@ -250,9 +250,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
 
                 return true;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                MessageBox.Show($"IsLoggin: {ex.Message}", "Ha ocurrido un error", MessageBoxButtons.OK);
                 return false;
             }
         }
@@ -481,7 +481,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
                 }
 
                 // Si estamos en la página del login por medio del Fiel
-                if (IsLoginPage(WebViewEdge.Source, "/nidp/app"))
+                if (IsLoginPage(WebViewEdge.Source, "/nidp/app") && !IsLoginPage(WebViewEdge.Source, "/nidp/app/plogout"))
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo
                     {
@@ -538,7 +538,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
 
                     // Ejecutar la Acción (Boton de Consulta mediante JavaScript por el momento)
                     WebViewEdge.CoreWebView2.ExecuteScriptAsync("window.document.querySelector('.btn.blueButton').click();");
-
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo
+                    {
+                        StepCustom = "HIDELOADING",
+                    });
 
                 }
 
@@ -554,7 +557,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.WinForms.Forms.VisoresSAT
 
                     // Ejecutar la Acción (Boton de Consulta mediante JavaScript por el momento)
                     WebViewEdge.CoreWebView2.ExecuteScriptAsync("window.document.querySelector('.btn.blueButton').click();");
-
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo
+                    {
+                        StepCustom = "HIDELOADING",
+                    });
                 }
             }
             catch (Exception ex)
