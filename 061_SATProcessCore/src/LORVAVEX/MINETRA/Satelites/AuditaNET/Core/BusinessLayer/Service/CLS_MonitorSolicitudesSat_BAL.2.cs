@@ -382,10 +382,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                 solicitudSAT.CodEstatus = "1012";
                                 solicitudSAT.Mensaje = EstatusBAL.DiccionarioCodigos[solicitudSAT.CodEstatus];
                                 SolicitudSATBALActual.Save(solicitudSAT);
-                            }
 
-                            CLS_controlsolicitudInfo controlsolicitud = controlsolicitudBAL.BuildControlSolicitud(solicitudSAT, SolicitudSAT.Status.Descargando, SolicitudSAT.Status.DescargaFallida, Acciones.Descargar, solicitudSAT.Mensaje, true);
-                            controlsolicitudBAL.Save(controlsolicitud);
+                                CLS_controlsolicitudInfo controlsolicitud = controlsolicitudBAL.BuildControlSolicitud(solicitudSAT, SolicitudSAT.Status.Descargando, SolicitudSAT.Status.DescargaFallida, Acciones.Descargar, solicitudSAT.Mensaje, true);
+                                controlsolicitudBAL.Save(controlsolicitud);
+                            }
 
                         }, TaskContinuationOptions.OnlyOnFaulted);
                         // The pause spaces out task starts, so each download started in one call
@@ -446,10 +446,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                     conwkSatInfo.CodEstatus = "1013";
                                     conwkSatInfo.Mensaje = EstatusBAL.DiccionarioCodigos[conwkSatInfo.CodEstatus];
                                     SolicitudSATBALActual.Save(conwkSatInfo);
-                                }
 
-                                CLS_controlsolicitudInfo controlsolicitud = controlsolicitudBAL.BuildControlSolicitud(conwkSatInfo, SolicitudSAT.Status.Extrayendo, SolicitudSAT.Status.ExtraccionFallida, Acciones.Extraer, conwkSatInfo.Mensaje, true);
-                                controlsolicitudBAL.Save(controlsolicitud);
+                                    CLS_controlsolicitudInfo controlsolicitud = controlsolicitudBAL.BuildControlSolicitud(conwkSatInfo, SolicitudSAT.Status.Extrayendo, SolicitudSAT.Status.ExtraccionFallida, Acciones.Extraer, conwkSatInfo.Mensaje, true);
+                                    controlsolicitudBAL.Save(controlsolicitud);
+                                }
                             }
                         }, TaskContinuationOptions.OnlyOnFaulted);
                         System.Threading.Thread.Sleep(TiempoEspera);
@@ -505,10 +505,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                                 conwkSatInfo.CodEstatus = "1014";
                                 conwkSatInfo.Mensaje = EstatusBAL.DiccionarioCodigos[conwkSatInfo.CodEstatus];
                                 SolicitudSATBALActual.Save(conwkSatInfo);
-                            }
 
-                            CLS_controlsolicitudInfo controlsolicitud = controlsolicitudBAL.BuildControlSolicitud(conwkSatInfo, SolicitudSAT.Status.Importando, SolicitudSAT.Status.ImportacionFallida, Acciones.Importar, conwkSatInfo.Mensaje, true);
-                            controlsolicitudBAL.Save(controlsolicitud);
+                                CLS_controlsolicitudInfo controlsolicitud = controlsolicitudBAL.BuildControlSolicitud(conwkSatInfo, SolicitudSAT.Status.Importando, SolicitudSAT.Status.ImportacionFallida, Acciones.Importar, conwkSatInfo.Mensaje, true);
+                                controlsolicitudBAL.Save(controlsolicitud);
+                            }
 
                         }, TaskContinuationOptions.OnlyOnFaulted);
                         System.Threading.Thread.Sleep(TiempoEspera);
