@@ -151,8 +151,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // verifier the connection strings it checks.
                 VerifyProjects();
 
-                // Handlers are added on every call, so calling Start twice on the same instance
-                // subscribes them twice and each event reaches them twice.
+                // Handlers are added on every call and removed by Stop, so a restart after Stop
+                // subscribes them once; two Starts without a Stop still subscribe them twice.
                 Verify.OnResourcesVerificationSuccess += Verify_OnResourcesVerificationSuccess;
                 Verify.OnResourcesVerificationError += Verify_OnResourcesVerificationError;
                 Verify.OnResourcesVerificationStatus += Verify_OnResourcesVerificationStatus;
@@ -182,6 +182,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             if (MonitoringTokenSource != null)
             {
                 Verify.Stop();
+                Verify.OnResourcesVerificationSuccess -= Verify_OnResourcesVerificationSuccess;
+                Verify.OnResourcesVerificationError -= Verify_OnResourcesVerificationError;
+                Verify.OnResourcesVerificationStatus -= Verify_OnResourcesVerificationStatus;
                 MonitoringTokenSource.Cancel();
                 MonitoringTokenSource.Dispose();
                 MonitoringTokenSource = null;
@@ -869,7 +872,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                     CLS_ServiceSettings.ConfigurationInfo.ExpirationHours = data.ExpirationHours;
                 }
-                catch { }
+                catch (Exception exConfig)
+                {
+                    SATProcessCore.Global.Funciones.Log("CheckingServer: " + exConfig.Message, EventLogEntryType.Error);
+                }
             }
             catch (Exception ex)
             {
