@@ -378,7 +378,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
             public int GetHashCode(CLS_SolicitudUsuario_Info obj)
             {
-                return obj.IdInterno.GetHashCode();
+                return obj.IdInterno.ToLower().GetHashCode();
             }
         }
     }
