@@ -110,11 +110,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
         {
             try
             {
-                // The as cast gives null for a body of another type; the log line below then
-                // throws and the catch logs it.
+                // The as cast gives null for a body of another type; the log line below
+                // shows it empty and the check after it skips the registration.
                 var ClientInfo = CLS_Json.DeserializeObject(Data, typeof(CLS_ServerZeroClient.Client_Info)) as CLS_ServerZeroClient.Client_Info;
 
-                Funciones.Log("REGISTRO APPLICACION : " + ClientInfo.Id + " | " + ClientInfo.Alias + " - " + ClientInfo.Name );
+                Funciones.Log("REGISTRO APPLICACION : " + ClientInfo?.Id + " | " + ClientInfo?.Alias + " - " + ClientInfo?.Name );
 
                 // ConnClientInfo is tested twice; the second test changes nothing.
                 if (ConnClientInfo != null && ClientInfo != null && ConnClientInfo != null)
@@ -429,6 +429,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                     //Agrega el cliente a la lista
                     ConnectedClientBal.ClientAdd(AcceptedClient);
+                }
+                else
+                {
+                    AcceptedClient.ClientSocket.Close();
                 }
 
             }
