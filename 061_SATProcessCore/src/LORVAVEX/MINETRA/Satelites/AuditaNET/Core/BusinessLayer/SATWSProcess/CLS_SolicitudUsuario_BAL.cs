@@ -128,6 +128,7 @@ public class CLS_SolicitudUsuario_BAL
                     Thread.Sleep(5000);
                     continue;
                 }
+                throw;
             }
         } while (true);
     }
@@ -227,9 +228,9 @@ public class CLS_SolicitudUsuario_BAL
                     }
                     else
                     {
-                        // When no metadata has been imported, the request is treated as 100
-                        // percent and so is marked completed below.
-                        dr["Avance"] = 100;
+                        // When no metadata has been imported, the request is treated as 0
+                        // percent and so is not marked completed below.
+                        dr["Avance"] = 0;
                     }
                     //cuando el porcentaje esta al 100 pasa la solicitud al estado de completado
                     if (Convert.ToDouble(dr["Avance"].ToString()) >= 100)
