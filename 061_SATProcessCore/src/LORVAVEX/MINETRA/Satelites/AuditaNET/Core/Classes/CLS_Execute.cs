@@ -56,7 +56,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
             try
             {
                 //Obtener parametros de archivo AUDITA.PROCNASA
-                if (GLOBAL.CONFIG == null || string.IsNullOrEmpty(GLOBAL.CONFIG.SystemConnectionString))
                 {
                     GLOBAL.CONFIG = new CLS_Config99("Lorvavex", Path);
 
@@ -719,7 +718,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
                     {
                         string Resultados = strResult;
                     }
-                    ResponseSZ = this.GetResponseFromString(string.Format("{0}|{1}|{2}|||||||", IDbitacora, true, "Proceso finalizado Incorrectamente."));
+                    ResponseSZ = this.GetResponseFromString(string.Format("{0}|{1}|{2}|||||||", IDbitacora, false, "Proceso finalizado Incorrectamente. " + ex.Message));
                     ResponseSZ.OK = false;
                 }
                 finally
