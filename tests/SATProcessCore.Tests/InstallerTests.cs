@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.EVRERA.DataAccess;
@@ -61,6 +62,25 @@ namespace SATProcessCore.Tests
             finally
             {
                 SqlHelper.CHKConnections = null;
+            }
+        }
+
+        [Fact]
+        public void DefaultStatusCatalog_IsReadWhenTheWorkingDirectoryIsNotTheProgramFolder()
+        {
+            // a service starts in another directory than its program's
+            string start = Environment.CurrentDirectory, elsewhere = Path.Combine(_project.Folder, "cwd");
+            Directory.CreateDirectory(elsewhere);
+            try
+            {
+                Environment.CurrentDirectory = elsewhere;
+                var rows = new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess.CLS_EstatusBAL("").GetDefaultData();
+                Assert.NotEqual(0, rows.Rows.Count);
+                Assert.Empty(Directory.GetFiles(elsewhere));
+            }
+            finally
+            {
+                Environment.CurrentDirectory = start;
             }
         }
     }
