@@ -129,7 +129,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             // The lock is a file per project, so it is shared by every process running from the
             // same base directory, not just by threads in this one.
             string sLockFile = Path.Combine(sPath, $"{ProjectId}.lock");
-
+            bool bLockOwned = false;
+            SqlConnection UsarConnection = null;
             try
             {
                 // The waits grow 10, 20, 30 and then 60 seconds. Thirteen tries therefore add up
@@ -163,17 +164,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 {
                     throw new Exception("Hay una importación de metadatos en proceso.");
                 }
-                // Between the existence check and this create, another process could take the lock
-                // too; the check only narrows that window.
-                if(!File.Exists(sLockFile))
-                {
-                    File.Create(sLockFile).Dispose();
-                }
+                // CreateNew fails when another process took the lock after the existence check.
+                new FileStream(sLockFile, FileMode.CreateNew).Dispose();
+                bLockOwned = true;
 
                 // A local temp table (#...) lives only on the session that created it. Creating
                 // it, bulk copying into it and running the procedure must therefore all use this
                 // one connection.
-                SqlConnection UsarConnection = new SqlConnection(ConnectionString);
+                UsarConnection = new SqlConnection(ConnectionString);
                 UsarConnection.Open();
                 // Including ProjectId keeps the name distinct per project, in line with the
                 // per-project lock.
@@ -213,8 +211,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
                 {
                     UsarConnection.Dispose();
                 }
-                // The lock is removed on the success path here and in the catch below on failure.
-                // Any exception leaves through the catch, so the lock never outlives the call.
+                // The lock is removed on the success path here and, when this call created it, in
+                // the catch below on failure, where the connection is disposed too.
                 if (File.Exists(sLockFile))
                 {
                     File.Delete(sLockFile);
@@ -222,7 +220,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATWSProcess
             }
             catch (Exception ex)
             {
-                if (File.Exists(sLockFile))
+                UsarConnection?.Dispose();
+                if (bLockOwned && File.Exists(sLockFile))
                 {
                     File.Delete(sLockFile);
                 }
