@@ -537,12 +537,13 @@ namespace SATProcessCore.BusinessLayer
                 catch (Exception ex)
                 {
                     execution.CurrentAttempt = ++execution.CurrentAttempt;
+                    BitacoraHeader.Message = ex.Message;
                 }
                 finally
                 {
-                    // The header succeeds only when every detail succeeded. An empty list counts
-                    // as success, because 0 equals 0.
-                    BitacoraHeader.Success = BitacoraHeader.Detalles.Count == BitacoraHeader.Detalles.Where(x => x.Success == true).Count();
+                    // The header succeeds only when the run did not fail and every detail
+                    // succeeded. An empty list counts as success, because 0 equals 0.
+                    BitacoraHeader.Success = execution.CurrentAttempt == 0 && BitacoraHeader.Detalles.Count == BitacoraHeader.Detalles.Where(x => x.Success == true).Count();
                     CLS_Bitacora_BAL.Save(BitacoraHeader);
                     ExecutionBal.SaveFile(execution);
                 }
