@@ -1,10 +1,12 @@
 using System;
+using System.IO;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BusinessLayer;
 using LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks;
 using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Historics;
+using SATProcessCore.EntityObjects;
 using Xunit;
 
 namespace SATProcessCore.Tests
@@ -50,6 +52,19 @@ namespace SATProcessCore.Tests
 
             Assert.Equal(7, Convert.ToInt32(ProjectDb.Run(_project.System, "SELECT COUNT(*) FROM Notificaciones")));
             Assert.Equal("SATPROCESS_RESOURCES_VERIFICATION", new CLS_Notificacion_BAL().GetEntityObject("SATPROCESS_RESOURCES_VERIFICATION").EmailTemplateName);
+        }
+
+        [Fact]
+        public void TaskLog_WithAMultiLineError_ReadsBackAsOneRun()
+        {
+            var log = new CLS_Bitacora_BAL { pathService = Path.Combine(_project.Folder, "BITACORA") };
+            log.GetBitacora(DateTime.Today);
+            CLS_Bitacora_BAL.Save(new CLS_Bitacora_Info { GroupName = "Encabezado", ExecutionKey = "run-1", ExecutionDate = DateTime.Now, IdProject = 1, Message = "Error:\nTimeout | sin respuesta" });
+
+            var runs = log.GetBitacora(DateTime.Today);
+
+            Assert.Single(runs);
+            Assert.Equal("run-1", runs[0].ExecutionKey);
         }
     }
 }
