@@ -286,19 +286,19 @@ namespace SATProcessCore.BusinessLayer.Service
         {
             try
             {
-                Funciones.Log("ExtractionStartProcess ", "Solicitud_" + solicitudInfoSAT.IdSolicitudUsuario);
+                Funciones.Log("ExtractionStartProcess ", "Solicitud_" + solicitudInfoSAT?.IdSolicitudUsuario);
                 if (solicitudInfoSAT == null || solicitudInfoSAT.Id <= 0)
                     throw new Exception();
                 var companyBAL = new CLS_CompaniaBAL() { ConnectionString = ConnectionString};
                 // Retries every 5 seconds while reading the company throws. If the read returns
-                // null without throwing, the loop runs again immediately with no pause. It never
-                // ends if the company stays unavailable.
+                // null without throwing, the loop ends and the missing company is rejected below.
+                // It never ends if reading the company keeps throwing.
                 while(true)
                 {
                     try
                     {
                         CompanyInfo = companyBAL.GetCompaniaInfo();
-                        if (CompanyInfo != null) break;
+                        break;
                     }
                     catch
                     {
@@ -338,7 +338,7 @@ namespace SATProcessCore.BusinessLayer.Service
             }
             catch (Exception EX)
             {
-                Funciones.Log("ExtractionStartProcess Extraccion fallida", "Solicitud_" + solicitudInfoSAT.IdSolicitudUsuario);
+                Funciones.Log("ExtractionStartProcess Extraccion fallida", "Solicitud_" + solicitudInfoSAT?.IdSolicitudUsuario);
                 return new ResulExtraction("999", eTypeResult.Failed, EX.Message);
                 
             }
