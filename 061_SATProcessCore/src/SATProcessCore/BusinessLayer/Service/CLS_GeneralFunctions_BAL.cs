@@ -91,7 +91,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 {
                     CLS_GeneralFunctions_BAL.servicePath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, CLS_GeneralFunctions_BAL._ServiceExe);
                 }
-                else { CLS_GeneralFunctions_BAL.servicePath = System.IO.Path.Combine(CLS_GeneralFunctions_BAL.servicePath, CLS_GeneralFunctions_BAL._ServiceExe); }
+                else if (!CLS_GeneralFunctions_BAL.servicePath.EndsWith(CLS_GeneralFunctions_BAL._ServiceExe, StringComparison.OrdinalIgnoreCase)) { CLS_GeneralFunctions_BAL.servicePath = System.IO.Path.Combine(CLS_GeneralFunctions_BAL.servicePath, CLS_GeneralFunctions_BAL._ServiceExe); }
 
 
                 if (!System.IO.File.Exists(servicePath))
@@ -231,10 +231,12 @@ namespace SATProcessCore.BusinessLayer.Service
                     throw new Exception("El servicio de SATProcess no está instalado en su sistema.");
                 }
                 string ServiceName = $"{CLS_GeneralFunctions_BAL.ServiceName}${LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode}";
-                ServiceController sc = new ServiceController(ServiceName);
-                // Status is read once, so a service that is starting or stopping reports false
-                // here and also false from IsServiceStopped.
-                return (sc.Status == ServiceControllerStatus.Running);
+                using (ServiceController sc = new ServiceController(ServiceName))
+                {
+                    // Status is read once, so a service that is starting or stopping reports false
+                    // here and also false from IsServiceStopped.
+                    return (sc.Status == ServiceControllerStatus.Running);
+                }
             }
             catch (Exception ex) { throw ex; }
         }
@@ -253,8 +255,10 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
 
                 string ServiceName = $"{CLS_GeneralFunctions_BAL.ServiceName}${LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode}";
-                ServiceController sc = new ServiceController(ServiceName);
-                return (sc.Status == ServiceControllerStatus.Stopped);
+                using (ServiceController sc = new ServiceController(ServiceName))
+                {
+                    return (sc.Status == ServiceControllerStatus.Stopped);
+                }
             }
             catch (Exception ex) { throw ex; }
         }
@@ -268,11 +272,13 @@ namespace SATProcessCore.BusinessLayer.Service
             try
             {
                 string ServiceName = $"{CLS_GeneralFunctions_BAL.ServiceName}${LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode}";
-                ServiceController sc = new ServiceController(ServiceName);
-                // Reading Status throws when no service has this name, so the read itself is the
-                // existence test. Any other failure, such as denied access, also gives false.
-                ServiceControllerStatus status = sc.Status;
-                return true;
+                using (ServiceController sc = new ServiceController(ServiceName))
+                {
+                    // Reading Status throws when no service has this name, so the read itself is the
+                    // existence test. Any other failure, such as denied access, also gives false.
+                    ServiceControllerStatus status = sc.Status;
+                    return true;
+                }
             }
             catch (Exception) { return false; }
         }
