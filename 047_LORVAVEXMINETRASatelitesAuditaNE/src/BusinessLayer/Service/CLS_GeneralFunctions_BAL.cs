@@ -76,11 +76,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 #region Check if executable service exists
 
                 // servicePath, when set, is a folder, and the executable name is appended to it.
-                // It is a static field that this method overwrites, so a second call in the same
-                // process appends the name again.
+                // It is a static field that this method overwrites, so a path that already ends
+                // with the name (a second call in the same process) is kept.
                 if (string.IsNullOrWhiteSpace(servicePath))
                     servicePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, _ServiceExe);
-                else
+                else if (!servicePath.EndsWith(_ServiceExe, StringComparison.OrdinalIgnoreCase))
                     servicePath = Path.Combine(servicePath, _ServiceExe);
                 if (!File.Exists(servicePath))
                     throw new Exception("No se encontró AuditaNetService.exe reinstale o actualice a una versión mas actual.");
@@ -234,9 +234,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 string ServiceInstanceName = $"{ServiceName}${CONFIG.ProjectCode}";
 
-                ServiceController sc = new ServiceController(ServiceInstanceName);
-
-                return (sc.Status == ServiceControllerStatus.Running);
+                using (ServiceController sc = new ServiceController(ServiceInstanceName))
+                    return (sc.Status == ServiceControllerStatus.Running);
             }
             catch (Exception ex)
             {
@@ -256,9 +255,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
                 string ServiceInstanceName = $"{ServiceName}${CONFIG.ProjectCode}";
 
-                ServiceController sc = new ServiceController(ServiceInstanceName);
-
-                return (sc.Status == ServiceControllerStatus.Stopped);
+                using (ServiceController sc = new ServiceController(ServiceInstanceName))
+                    return (sc.Status == ServiceControllerStatus.Stopped);
             }
             catch (Exception ex)
             {
@@ -276,10 +274,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             {
                 string ServiceInstanceName = $"{ServiceName}${CONFIG.ProjectCode}";
 
-                ServiceController sc = new ServiceController(ServiceInstanceName);
-
-                ServiceControllerStatus scs = sc.Status;
-                return true;
+                using (ServiceController sc = new ServiceController(ServiceInstanceName))
+                {
+                    ServiceControllerStatus scs = sc.Status;
+                    return true;
+                }
             }
             catch (Exception ex)
             {
