@@ -191,6 +191,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         {
                             ws_client.Close();
                         }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
+                        }
                     }
                 }
 
@@ -302,6 +306,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         {
                             ws_client.Close();
                         }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
+                        }
                     }
                 }
 
@@ -359,6 +367,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         {
                             ws_client.Close();
                         }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
+                        }
                     }
                 }
 
@@ -406,6 +418,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         {
                             ws_client.Close();
                         }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
+                        }
                     }
                 }
 
@@ -449,6 +465,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         if (ws_client != null && ws_client.State == CommunicationState.Opened)
                         {
                             ws_client.Close();
+                        }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
                         }
                     }
                 }
@@ -501,6 +521,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         {
                             ws_client.Close();
                         }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
+                        }
                     }
                 }
             }
@@ -544,6 +568,10 @@ namespace SATProcessCore.BusinessLayer.Service
                         if (ws_client != null && ws_client.State == CommunicationState.Opened)
                         {
                             ws_client.Close();
+                        }
+                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                        {
+                            ws_client.Abort();
                         }
                     }
                 }
