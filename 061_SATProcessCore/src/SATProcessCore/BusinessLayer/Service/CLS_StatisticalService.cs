@@ -164,6 +164,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 finally
                 {
                     if (ws_client.State == CommunicationState.Opened) { ws_client.Close(); }
+                    else { ws_client.Abort(); }
                 }
                 return lastverification;
             }
