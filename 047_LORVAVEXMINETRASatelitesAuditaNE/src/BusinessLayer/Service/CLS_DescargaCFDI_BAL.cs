@@ -146,7 +146,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
 
         /// <summary>
         /// Runs the download and leaves the request in a waiting status on success. On failure it
-        /// maps the current status to its matching failed status and saves it, without rethrowing.
+        /// maps the current status to its matching failed status, saves it and rethrows.
         /// </summary>
         void DownloadProcess()
         {
@@ -216,6 +216,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 }
                 ChangeEstatus(ref wsSolicitud, wsSolicitud.EstatusAuditaNET);
                 Processing = false;
+                throw;
             }
         }
 

@@ -204,6 +204,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // exception happened is written again.
                 ChangeEstatus(ref _WSSolicitudDataSet, _WSSolicitudDataSet.EstatusAuditaNET);
                 Processing = false;
+                throw;
             }
         }
 
