@@ -209,7 +209,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         {
             string processId = Guid.NewGuid().ToString();
             string metadataFileName = string.Empty;
-            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}", invoiceType));
+            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}-{1}", invoiceType, processId));
             string xmlFolder = Path.Combine(ExecutionPath, "TEMP", "XMLS", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), processId);
             string errorFolder = Path.Combine(ExecutionPath, "TEMP", "ERRORES", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), processId);
             string metadataFilesFolder = Path.Combine(ExecutionPath, "TEMP", "METADATAFILES", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType));
@@ -306,7 +306,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         {
             string processId = Guid.NewGuid().ToString();
             string metadataFileName = string.Empty;
-            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}", invoiceType));
+            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}-{1}", invoiceType, processId));
             string xmlFolder = Path.Combine(ExecutionPath, "TEMP", "XMLS", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), processId);
             string errorFolder = Path.Combine(ExecutionPath, "TEMP", "ERRORES", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), processId);
             string metadataFilesFolder = Path.Combine(ExecutionPath, "TEMP", "METADATAFILES", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType));
@@ -387,7 +387,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         {
             string processId = Guid.NewGuid().ToString();
             string metadataFileName = string.Empty;
-            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}", invoiceType));
+            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}-{1}", invoiceType, processId));
             string xmlFolder = Path.Combine(ExecutionPath, "TEMP", "XMLS", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), processId);
             string uuidsFilesFolder = Path.Combine(ExecutionPath, "TEMP", "TXTFILES", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), processId);
             string metadataFilesFolder = Path.Combine(ExecutionPath, "TEMP", "METADATAFILES", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType));
@@ -448,7 +448,7 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         {
             string processId = Guid.NewGuid().ToString();
             string metadataFileName = string.Empty;
-            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}", invoiceType));
+            string fielFolder = Path.Combine(Path.GetTempPath(), "Minetra", "PHPDescargas", string.Format("FIEL-{0}", ProjectID), string.Format("{0}-{1}", invoiceType, processId));
             // Year and month are part of the path so different periods of the same project do not
             // share folders.
             string xmlFolder = Path.Combine(ExecutionPath, "TEMP", "XMLS", string.Format("{0}", ProjectID), string.Format("{0}", invoiceType), string.Format("{0}", year), string.Format("{0}", month), processId);
