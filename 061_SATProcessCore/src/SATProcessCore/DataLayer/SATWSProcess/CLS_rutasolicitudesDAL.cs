@@ -145,9 +145,9 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                     sql.AppendLine("else");
                     sql.AppendLine("begin");
                     // With no control row for this request and status, every route for the status
-                    // comes back and only the first row is used, so the order the table returns
-                    // decides the result.
-                    sql.AppendLine("select * from " + HeaderTableName + " where @estatus=estatus");
+                    // that Delete has not soft-deleted comes back and only the first row is used,
+                    // so the order the table returns decides the result.
+                    sql.AppendLine("select * from " + HeaderTableName + " where @estatus=estatus and NUM_DOC > 0");
                     sql.AppendLine("end");
                     var dt = SqlHelper.ExecuteDatatable(sql.ToString(), ConnectionString);
                     if (dt != null && dt.Rows.Count > 0)
