@@ -158,7 +158,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 sqlDat.AppendLine("end");
                 sqlDat.AppendLine("else");
                 sqlDat.AppendLine("begin");
-                sqlDat.AppendLine("select * from " + this.HeaderTableName + " where @estatus=estatus");
+                sqlDat.AppendLine("select * from " + this.HeaderTableName + " where @estatus=estatus and NUM_DOC > 0");
                 sqlDat.AppendLine("end");
                 
                 DataTable datos = SqlHelper.ExecuteDatatable(sqlDat.ToString(), ConnectionString);
