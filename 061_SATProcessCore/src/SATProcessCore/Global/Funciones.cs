@@ -312,6 +312,10 @@ namespace SATProcessCore.Global
             if (string.IsNullOrWhiteSpace(new_version))
                 return false;
 
+            Version currentParsed, newParsed;
+            if (Version.TryParse(current_version.Trim(), out currentParsed) && Version.TryParse(new_version.Trim(), out newParsed))
+                return newParsed > currentParsed;
+
             using (var dt = new DataTable())
             {
                 dt.Columns.Add("new_version", typeof(string));
