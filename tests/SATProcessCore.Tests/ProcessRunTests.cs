@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using LORVAVEX.EVRERA;
 using LORVAVEX.EVRERA.BusinessLayer;
@@ -7,6 +8,8 @@ using LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks;
 using SATProcessCore.BusinessLayer;
 using SATProcessCore.BusinessLayer.Historics;
 using SATProcessCore.EntityObjects;
+using SATProcessCore.EntityObjects.SATWSProcess;
+using LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.SATWSProcess;
 using Xunit;
 
 namespace SATProcessCore.Tests
@@ -65,6 +68,23 @@ namespace SATProcessCore.Tests
 
             Assert.Single(runs);
             Assert.Equal("run-1", runs[0].ExecutionKey);
+        }
+
+        [Fact]
+        public void MetadataRun_ResumesWithItsSavedFlags_WhenTheLastLineWasCutShort()
+        {
+            var request = new CLS_SolicitudInfo { IdSolicitud = "SAT-1", IdSolicitudUsuario = Guid.NewGuid().ToString("N") };
+            var status = new MetadataStatus();
+            status.WriteStatus(request, new MetadataStatus("SAT-1", 10, true, true, true, false, false, true));
+            string file = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Metadata", "Requests", "MetadataStatus-" + request.IdSolicitudUsuario + ".txt");
+            // The service stopped in the middle of the next append.
+            File.AppendAllText(file, "|SAT-2|10|Tr");
+
+            var resumed = new CLS_SolicitudInfo { IdSolicitud = "SAT-1" };
+            status.RestoreStatus(request.IdSolicitudUsuario, new List<CLS_SolicitudInfo> { resumed });
+            File.Delete(file);
+
+            Assert.True(resumed.Downloaded);
         }
     }
 }
