@@ -24,6 +24,11 @@ namespace SATProcessCore.Tests
         /// <summary>Runs the option, closing every window it opens; returns its result and the windows seen.</summary>
         private (object Result, List<string> Windows) Run(string args)
         {
+            return Closing(() => new SATProcessWinForm.Classes.CLS_Execute().ExecuteOption("1", args, _project.Folder));
+        }
+
+        private static (object Result, List<string> Windows) Closing(Func<object> job)
+        {
             var seen = new List<string>();
             var closer = new Timer { Interval = 200 };
             closer.Tick += (s, e) =>
@@ -38,7 +43,7 @@ namespace SATProcessCore.Tests
             closer.Start();
             try
             {
-                return (new SATProcessWinForm.Classes.CLS_Execute().ExecuteOption("1", args, _project.Folder), seen);
+                return (job(), seen);
             }
             finally
             {
@@ -53,6 +58,19 @@ namespace SATProcessCore.Tests
             var (result, windows) = Run("admin admin INSTALL");
             Assert.Equal(1, result);
             Assert.Contains(windows, w => w.StartsWith("xSPC500012:"));
+        }
+
+        [Fact]
+        public void DownloadCenterFields_RefuseAYearWithLetters()
+        {
+            using (var fields = new SATProcessWinForm.Controls.Ctrl_DownloadCenterTemplateFields())
+            {
+                fields.Controls.Find("EjercicioTextEdit", true)[0].Text = "ejercicio 2021";
+                var (result, windows) = Closing(() => fields.GetDownloadCenterTemplateFields("DiotPorPeriodo"));
+
+                Assert.Null(result);
+                Assert.Single(windows);
+            }
         }
 
         [Fact]
