@@ -61,6 +61,14 @@ namespace SATProcessCore.Tests
         }
 
         [Fact]
+        public void DownloadCenter_OpensItsWindow()
+        {
+            var (result, windows) = Run("admin admin ANSH");
+            Assert.Equal(1, result);
+            Assert.Contains(windows, w => w.StartsWith("xSPP120010:"));
+        }
+
+        [Fact]
         public void DownloadCenterFields_RefuseAYearWithLetters()
         {
             using (var fields = new SATProcessWinForm.Controls.Ctrl_DownloadCenterTemplateFields())

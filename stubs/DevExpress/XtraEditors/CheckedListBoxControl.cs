@@ -4,8 +4,11 @@ using System.Windows.Forms;
 namespace DevExpress.XtraEditors
 {
     /// <summary>A WinForms CheckedListBox that checks on a click.</summary>
-    public class CheckedListBoxControl : CheckedListBox
+    public class CheckedListBoxControl : CheckedListBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
+
         public CheckedListBoxControl() { CheckOnClick = true; }
 
         public void CheckAll() { for (int i = 0; i < Items.Count; i++) SetItemChecked(i, true); }

@@ -4,8 +4,11 @@ using System.Windows.Forms;
 namespace DevExpress.XtraEditors
 {
     /// <summary>A WinForms ListBox; DrawItem handlers draw the items themselves (owner drawing).</summary>
-    public class ListBoxControl : ListBox
+    public class ListBoxControl : ListBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
+
         ListBoxDrawItemEventHandler drawItem;
 
         public new event ListBoxDrawItemEventHandler DrawItem
