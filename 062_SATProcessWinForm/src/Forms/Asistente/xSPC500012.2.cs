@@ -329,22 +329,12 @@ namespace SATProcessWinForm.Forms.Asistente
         {
             try
             {
-                // Events are switched off here and turned back on once the users are loaded, by
-                // the ERROR callback, or right away when the list is already filled. The user list
-                // is fetched only while the combo is empty.
-                if (bEnableEvents)
+                // The user list is fetched only while the combo is empty; events are switched off
+                // meanwhile and turned back on once the users are loaded, or by the ERROR callback.
+                if (bEnableEvents && WindowsUserComboBoxEdit.Properties.Items.Count <= 0)
                 {
                     bEnableEvents = false;
-
-                    if (WindowsUserComboBoxEdit.Properties.Items.Count <= 0)
-                    {
-                        _CallBack.RunMethod(new Thread(LoadUsersWindows));
-                    }
-                    else
-                    {
-                        bEnableEvents = true;
-                    }
-
+                    _CallBack.RunMethod(new Thread(LoadUsersWindows));
                 }
 
             }

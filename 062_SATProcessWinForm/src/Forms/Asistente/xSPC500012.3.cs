@@ -65,7 +65,6 @@ namespace SATProcessWinForm.Forms.Asistente
                         xfrmProgress.Close();
                     }
                 }
-                LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString = currentsystemconnectionstring;
             }
             catch (Exception ex)
             {

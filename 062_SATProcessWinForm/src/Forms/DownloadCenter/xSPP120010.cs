@@ -1175,26 +1175,22 @@ namespace SATProcessWinForm.Forms.DownloadCenter
                                 MssgGral = "Espere un momento",
                                 MssgDet = "Abriendo los meses cerrados del rango solicitado..."
                             });
-                            // Reopens months grouped by their start date. For each group it calls
-                            // OpenMonth for every entry and updates that entry's closed flag.
-                            foreach (IGrouping<DateTime, CLS_ProjectSolicitud_Info> DateGroup in ClosedMonthProject.GroupBy(x => x.startDate))
+                            // Calls OpenMonth for every closed entry and updates that entry's closed flag.
+                            foreach (CLS_ProjectSolicitud_Info Item in ClosedMonthProject)
                             {
-                                foreach (CLS_ProjectSolicitud_Info Item in DateGroup)
+                                try
                                 {
-                                    try
+                                    CLS_ImportIncidents_BAL ImportIncidentsBAL = new CLS_ImportIncidents_BAL(Item.project.EbookConnectionString);
+                                    bool IsOpenMonth = ImportIncidentsBAL.OpenMonth(Item.startDate.Month, Item.startDate.Year, Item.project.Id);
+                                    Item.isClosedMonth = !IsOpenMonth;
+                                }
+                                catch (Exception error)
+                                {
+                                    CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                                     {
-                                        CLS_ImportIncidents_BAL ImportIncidentsBAL = new CLS_ImportIncidents_BAL(Item.project.EbookConnectionString);
-                                        bool IsOpenMonth = ImportIncidentsBAL.OpenMonth(Item.startDate.Month, Item.startDate.Year, Item.project.Id);
-                                        Item.isClosedMonth = !IsOpenMonth;
-                                    }
-                                    catch (Exception error)
-                                    {
-                                        CallBack.FireEvent(new CLS_BackgroundResponseInfo()
-                                        {
-                                            StepCustom = "ERROR",
-                                            MssgError = string.Format("No se pudo reabrir el mes {0}/{1} de {2}: {3}", Item.startDate.Month, Item.startDate.Year, Item.project.Name, error.Message)
-                                        });
-                                    }
+                                        StepCustom = "ERROR",
+                                        MssgError = string.Format("No se pudo reabrir el mes {0}/{1} de {2}: {3}", Item.startDate.Month, Item.startDate.Year, Item.project.Name, error.Message)
+                                    });
                                 }
                             }
                         }
