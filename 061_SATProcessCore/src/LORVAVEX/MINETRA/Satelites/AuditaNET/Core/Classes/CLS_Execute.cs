@@ -56,15 +56,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes
             try
             {
                 //Obtener parametros de archivo AUDITA.PROCNASA
-                {
-                    GLOBAL.CONFIG = new CLS_Config99("Lorvavex", Path);
+                GLOBAL.CONFIG = new CLS_Config99("Lorvavex", Path);
 
-                    GLOBAL.CONFIG.Read();
-                    GLOBAL.CONFIG.CONN_STRING_SIST = GLOBAL.CONFIG.EstuderConnectionString;
-                    GLOBAL.CONFIG.CONN_STRING_PASS = GLOBAL.CONFIG.PassConnectionString;
-                    GLOBAL.CONFIG.CONN_STRING_BOOK = GLOBAL.CONFIG.SystemConnectionString;
-                    GLOBAL.CONFIG.CLAVE_SISTEMA = SATProcessCore.Properties.Resources.ProgramName;
-                }
+                GLOBAL.CONFIG.Read();
+                GLOBAL.CONFIG.CONN_STRING_SIST = GLOBAL.CONFIG.EstuderConnectionString;
+                GLOBAL.CONFIG.CONN_STRING_PASS = GLOBAL.CONFIG.PassConnectionString;
+                GLOBAL.CONFIG.CONN_STRING_BOOK = GLOBAL.CONFIG.SystemConnectionString;
+                GLOBAL.CONFIG.CLAVE_SISTEMA = SATProcessCore.Properties.Resources.ProgramName;
 
                 //Validar que existan los datos de conexion
                 if (!SqlHelper.VerifyDatabaseConnection(GLOBAL.CONFIG.SystemConnectionString))

@@ -352,11 +352,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                         ProjectSolicitudUsuario_BAL.Save(SolicitudUsuarioInfo);
                         ProjectSolicitudUsuario_BAL.SaveSolicitudUsuarioAsync(SolicitudUsuarioInfo);
                         SATProcessCore.Global.Funciones.Log("Metadatos fallo, save. Solicitud usuario detenido", "Solicitud_" + SolicitudUsuario.IdInterno);
-                    }
-                    // The stop log is saved only when the project record exists.
-                    if (SolicitudUsuarioInfo != null)
                         SaveLog(SolicitudUsuarioInfo, SATProcessCore.EntityObjects.Enums.DownloadCenter.eLogType.Error
                             , "Deteniendo Solicitud", string.Format("La solicitud de {0} se ha detenido {1}", SolicitudUsuarioInfo.TipoComprobante, MetodoDescarga), false);
+                    }
                     SATProcessCore.Global.Funciones.Log(string.Format("Id: {0} | {1} | ProjectId: {2}", SolicitudUsuario.Id, SolicitudUsuario.IdInterno, ProjectId), "ErroresMetadatos");
                 }
 

@@ -865,17 +865,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
             {
                 var currentPort = CLS_ServiceSettings.ConfigurationInfo.Port;
 
-                try
-                {
-                    CLS_Configuration_BAL conf = new CLS_Configuration_BAL();
-                    CLS_Configuration_Info data = conf.LoadFromFile();
+                CLS_Configuration_BAL conf = new CLS_Configuration_BAL();
+                CLS_Configuration_Info data = conf.LoadFromFile();
 
-                    CLS_ServiceSettings.ConfigurationInfo.ExpirationHours = data.ExpirationHours;
-                }
-                catch (Exception exConfig)
-                {
-                    SATProcessCore.Global.Funciones.Log("CheckingServer: " + exConfig.Message, EventLogEntryType.Error);
-                }
+                CLS_ServiceSettings.ConfigurationInfo.ExpirationHours = data.ExpirationHours;
             }
             catch (Exception ex)
             {
