@@ -235,16 +235,13 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 Texto.AppendLine(string.Format("CurrentAction: {0}", currentAction));
                 Funciones.Log(Texto.ToString(), "FailRuta");
 
-                // This is a new route built like DEFAULT_ROUTE, not the shared object. The two
-                // assignments below change only this copy. They echo the caller's code and
-                // status while leaving Accion as Detener and NewStatus as Detenido.
+                // This is a new route built like DEFAULT_ROUTE, not the shared object. It echoes
+                // the caller's code and status while keeping Accion Detener and NewStatus Detenido.
                 Route defaultResut = new Route(codeResult,
                     currentStatus,
-                    Acciones.Detener,
-                    SolicitudSAT.Status.Detenido,
-                    "La solicitud a sido detenida.");
-                defaultResut.CodeResult = codeResult;
-                defaultResut.CurrentStatus = currentStatus;
+                    DEFAULT_ROUTE.Accion,
+                    DEFAULT_ROUTE.NewStatus,
+                    DEFAULT_ROUTE.Message);
 
                 return defaultResut;
             }

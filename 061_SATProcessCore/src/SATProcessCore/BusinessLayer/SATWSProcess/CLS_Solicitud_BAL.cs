@@ -467,7 +467,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
         #region [=====Save=====]
 
         /// <summary>
-        /// Guarda la Solicitud, reintentando mientras ocurran errores
+        /// Guarda la Solicitud, reintentando mientras ocurran tiempos de espera
         /// </summary>
         /// <param name="SolicitudInfo">objeto de tipo CLS_SolicitudInfo</param>
         public int Save(CLS_SolicitudInfo SolicitudInfo)
@@ -876,11 +876,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     {
                         SolicitudSATMetadatos.ProjectId = SolicitudUsuario.IdProject;
                         if (SolicitudSATMetadatos.EstatusAuditaNET == SolicitudSAT.Status.Finalizado)
-                        {
                             SolicitudSATMetadatos.Processed = true;
-                            SolicitudesSATMetadatos.Add(SolicitudSATMetadatos);
-                            continue;
-                        }
                         SolicitudesSATMetadatos.Add(SolicitudSATMetadatos);
                     }
 
@@ -946,11 +942,6 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 List<CLS_SolicitudInfo> ListSAT = new List<CLS_SolicitudInfo>();
                 ListSolicitudInfo.ForEach(x => ListSAT.Add(x));
                 
-                // MaximoActual is the index of the last request in the copy, taken before any
-                // split adds children. New children are handed to recursive verification right
-                // after their parent is split.
-                int MaximoActual = ListSAT.Count - 1;
-                int nActual = 0;
                 //Iterar para hacer las solicitudes
                 foreach (CLS_SolicitudInfo iSolicitud in ListSAT)
                 {
@@ -1121,8 +1112,6 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                         Save(iSolicitud);
                         throw ex;
                     }
-
-                    nActual++;
                 }
             }
             catch (Exception ex)

@@ -303,7 +303,8 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     // month before the previous one; in January that is November of last year.
                     if (DateTime.Now.Day < DiasRespaldo)
                     {
-                        DateTime firstDayPreviousMonth = new DateTime(DateTime.Now.AddMonths(-1).Year, DateTime.Now.AddMonths(-1).Month, 1);
+                        DateTime previousMonth = DateTime.Now.AddMonths(-1);
+                        DateTime firstDayPreviousMonth = new DateTime(previousMonth.Year, previousMonth.Month, 1);
                         FechaFinal = firstDayPreviousMonth.AddSeconds(-1);
                     }
                     else

@@ -2185,21 +2185,13 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                 var scheduledDocument = new CLS_StandardSchedulingDocument(new CLS_SchedulingDocument_BAL(""), new CLS_SchedulingCompanies_BAL(""), "");
                 var document = scheduledDocument.GetScheduledDocument(projectUserRequest.ScheduledDocumentID);
                 if (document == null) return;
-                try
+                if (document.ProcessAs == eProcessAs.HISTORICO)
                 {
-                    if (document.ProcessAs == eProcessAs.HISTORICO)
-                    {
-                        satRequest.EstatusAuditaNET = SolicitudSAT.Status.Detenido;
-                        satRequest.Mensaje = "No se pudo completar el periodo solicitado debido a que alcanzó el limite de división y es un histórico";
-                        solicitudBAL.Save(satRequest);
-                    }
-                    else PhpWebScrapingBAL.DownloadAndImportXml(satRequest.FechaInicial, satRequest.FechaFinal, satRequest.InvoiceType, false);
+                    satRequest.EstatusAuditaNET = SolicitudSAT.Status.Detenido;
+                    satRequest.Mensaje = "No se pudo completar el periodo solicitado debido a que alcanzó el limite de división y es un histórico";
+                    solicitudBAL.Save(satRequest);
                 }
-                catch (Exception ex)
-                {
-                    Funciones.Log("DownloadSATRequestByWebScraping: " + ex.Message, $"Smart-Engine-{_ProjectId}");
-                    return;
-                }
+                else PhpWebScrapingBAL.DownloadAndImportXml(satRequest.FechaInicial, satRequest.FechaFinal, satRequest.InvoiceType, false);
 
                 var documentLogBAL = new CLS_ScheduledDocumentLog_BAL("");
                 var source = projectUserRequest.ByWebScraping ? "[Web Scraping]" : "[Web Service]";

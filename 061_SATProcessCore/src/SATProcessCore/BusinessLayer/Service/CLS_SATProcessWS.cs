@@ -49,8 +49,7 @@ namespace SATProcessCore.BusinessLayer.Service
                 }
                 finally
                 {
-                    if (ws_client.State == CommunicationState.Opened) { ws_client.Close(); }
-                    else if (ws_client.State == CommunicationState.Faulted) { ws_client.Abort(); }
+                    CloseClient(ws_client);
                 }
 
                 return inserted_id;
@@ -122,14 +121,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
 
@@ -187,14 +179,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
 
@@ -302,14 +287,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
 
@@ -363,14 +341,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
 
@@ -414,14 +385,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
 
@@ -462,14 +426,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
 
@@ -517,14 +474,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
             }
@@ -565,14 +515,7 @@ namespace SATProcessCore.BusinessLayer.Service
                     }
                     finally
                     {
-                        if (ws_client != null && ws_client.State == CommunicationState.Opened)
-                        {
-                            ws_client.Close();
-                        }
-                        else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
-                        {
-                            ws_client.Abort();
-                        }
+                        CloseClient(ws_client);
                     }
                 }
 
@@ -587,6 +530,17 @@ namespace SATProcessCore.BusinessLayer.Service
         #endregion
 
         #region Util
+        /// <summary>
+        /// Closes an opened client and aborts a faulted one, whose Close would throw.
+        /// </summary>
+        private static void CloseClient(SATProcessServiceClient ws_client)
+        {
+            if (ws_client != null && ws_client.State == CommunicationState.Opened)
+                ws_client.Close();
+            else if (ws_client != null && ws_client.State == CommunicationState.Faulted)
+                ws_client.Abort();
+        }
+
         /// <summary>
         /// Builds a new factory, binding and client with the stored credentials each time; the
         /// caller must close the client.

@@ -847,22 +847,16 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         }
 
         /// <summary>
-        /// Reruns the process when its output signals an expired or foreign session, deleting
-        /// the cookie before the retry. Only one retry is made after the cookie is deleted.
+        /// Reruns the process once when its output signals an expired or foreign session,
+        /// deleting the cookie before the retry.
         /// </summary>
         private string RunProcess(PhpProcess phpProcess, DownloadInfo downloadInfo, bool canceled, int timeInMinutes)
         {
-            string downloadResult;
-            bool cookieDeleted = false;
-            while (true)
+            string downloadResult = phpProcess.RunProcess(downloadInfo, false, canceled, timeInMinutes);
+            if (HasTheCookieExpired(downloadResult, downloadInfo.Rfc))
             {
-                downloadResult = phpProcess.RunProcess(downloadInfo, false, canceled, timeInMinutes);
-                if (cookieDeleted || !HasTheCookieExpired(downloadResult, downloadInfo.Rfc))
-                {
-                    break;
-                }
                 DeleteCookie(downloadInfo.Rfc);
-                cookieDeleted = true;
+                downloadResult = phpProcess.RunProcess(downloadInfo, false, canceled, timeInMinutes);
             }
             // The output is trimmed so the checks that follow see no surrounding whitespace.
             downloadResult = downloadResult?.Trim();
@@ -874,17 +868,11 @@ namespace SATProcessCore.BusinessLayer.WebScraping
         /// </summary>
         private string RunProcess(PhpProcess phpProcess, string uuidParameters, string companyRfc, int timeInMinutes)
         {
-            string downloadResult;
-            bool cookieDeleted = false;
-            while (true)
+            string downloadResult = phpProcess.RunProcess(uuidParameters, timeInMinutes);
+            if (HasTheCookieExpired(downloadResult, companyRfc))
             {
-                downloadResult = phpProcess.RunProcess(uuidParameters, timeInMinutes);
-                if (cookieDeleted || !HasTheCookieExpired(downloadResult, companyRfc))
-                {
-                    break;
-                }
                 DeleteCookie(companyRfc);
-                cookieDeleted = true;
+                downloadResult = phpProcess.RunProcess(uuidParameters, timeInMinutes);
             }
             downloadResult = downloadResult?.Trim();
             return downloadResult;
