@@ -2406,7 +2406,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess
                                             + string.Format("  IF @@TRANCOUNT>0 ROLLBACK {0}", "\n")
                                             + string.Format("END CATCH {0}", "\n");
 
-                // Uses the ConnectionString property. Errors are passed on to the caller.
+                // Uses the ConnectionString property. Errors outside the batch (e.g. the connection)
+                // are passed on to the caller; a statement error inside it is rolled back by its
+                // CATCH and not reported.
                 SqlHelper.ExecuteNonQuery(queryString, ConnectionString);
             }
             catch (Exception ex)

@@ -23,7 +23,8 @@ namespace SATProcessCore.Global
         private static Dictionary<int, ProjectSettings> _ProjectsMonitored = new Dictionary<int, ProjectSettings>();
         public static int ServicePort { get; set; }
         /// <summary>
-        /// The local time at which the service started, marked as local.
+        /// When the service started: set at start-up from Funciones.GetDateTimeNow() (Mexico
+        /// time); until then, the machine's local time when the class was first used.
         /// </summary>
         public static DateTime ServiceStartDate { get; set; } = DateTime.Now;
         public static string ServiceHostName { get; set; }

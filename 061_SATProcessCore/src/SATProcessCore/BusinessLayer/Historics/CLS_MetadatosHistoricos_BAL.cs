@@ -117,7 +117,8 @@ namespace SATProcessCore.BusinessLayer.Historics
         /// <summary>
         /// Imports a table of historic metadata: lock per project, build a temporary table from the
         /// book template, bulk copy the rows, then let the stored procedure move them into the
-        /// book. Any error ends with the lock removed and an exception prefixed "ImportMetadata: ".
+        /// book. Any error ends with the lock this import created removed and an exception
+        /// prefixed "ImportMetadata: ".
         /// </summary>
         public void ImportHistoricMetadata(DataTable data, int ProjectId = 0)
         {

@@ -69,9 +69,9 @@ namespace SATProcessCore.BusinessLayer.Service
         }
 
         /// <summary>
-        /// Sends each check on one shared client and updates the same list objects in place: Id on
-        /// success, Reintentos incremented on a non-positive id or any failure. The returned list
-        /// is the one passed in.
+        /// Sends each check on one client, replaced by a fresh one when a failure faults it, and
+        /// updates the same list objects in place: Id on success, Reintentos incremented on a
+        /// non-positive id or any failure. The returned list is the one passed in.
         /// </summary>
         public List<CLS_ProductCheck_Info> SubmitCheck(List<CLS_ProductCheck_Info> ListCheck_info)
         {

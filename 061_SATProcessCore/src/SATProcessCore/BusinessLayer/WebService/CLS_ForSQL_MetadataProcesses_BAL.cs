@@ -273,8 +273,9 @@ namespace SATProcessCore.BusinessLayer.WebService
                     }
 
                     // This check depends on the status set just above. A request at the maximum
-                    // division level is saved with code 1015 and not split further. The parent
-                    // itself is not added to the result list; only its parts' results are.
+                    // division level is saved with code 1015, added to the result list and not
+                    // split further. A request that is split is not added itself; only its parts'
+                    // results are.
                     if (satRequest.CodEstatus != "1015")
                     {
                         var dateList = RecalculateDates(satRequest, verification);

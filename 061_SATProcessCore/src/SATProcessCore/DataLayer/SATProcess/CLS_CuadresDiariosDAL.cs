@@ -368,8 +368,8 @@ namespace SATProcessCore.DataLayer.SATProcess
                 sb.Append($"     ELSE c.Estatus");
                 sb.Append($"  END AS Estatus,");
                 sb.Append($"  COALESCE(c.ValidadoCon, -1) AS ValidadoCon");
-                // The NUM_DOC > 0 filter sits in the join condition, not the WHERE clause, so a
-                // day whose only row has NUM_DOC 0 or less still appears with zero counts.
+                // CTE_Cuadres holds only rows with NUM_DOC > 0 (the join repeats the filter), and
+                // the LEFT JOIN still lists a day with none of them, with zero counts.
                 sb.Append($" FROM FechaCTE f LEFT JOIN CTE_Cuadres c ON f.Fecha = c.Fecha AND c.NUM_DOC > 0 AND c.Row_Num = 1");
                 sb.Append($" ORDER BY f.Fecha ASC OPTION(MAXRECURSION 0); ");
                 return SqlHelper.ExecuteDatatable(sb.ToString(), connection_string, TimeOut);
