@@ -778,8 +778,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
 
                 TheConnectionDataset = new DataSet();
                 dataadapter.Fill(TheConnectionDataset, SheetName);
-
-                theConnection.Close();
             }
             catch (Exception ex)
             {
@@ -835,8 +833,6 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     i = Convert.ToInt32(i) + 1;
                     col = 1;
                 }
-
-                excelApp.Workbooks.Close();
             }
             catch (Exception ex)
             {
