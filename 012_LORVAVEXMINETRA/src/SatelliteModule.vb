@@ -137,9 +137,9 @@ Friend Module SatelliteModule
             End If
 
             ' Read before the loop because every LoadProjectConfig call below replaces
-            ' CONFIG.ProjectCode. Satellites missing from validPROCNASAProjects fall back to the
-            ' code that was current on entry. CONFIG stays on the last project loaded after this
-            ' method returns.
+            ' CONFIG.ProjectCode. Satellites missing from validPROCNASAProjects, or given a code of
+            ' zero or less, fall back to the code that was current on entry. CONFIG stays on the
+            ' last project loaded after this method returns.
             Dim _ProjectCode As Integer = CInt(LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode)
             Dim _ContinueShowingReports As Boolean = False
             Dim _ErrorMessages As String = String.Empty
@@ -149,10 +149,11 @@ Friend Module SatelliteModule
                 Try
                     Select Case IterOrigin
                         Case SatelliteKind.Guardata
-                            ' The result is not checked. When loading fails, CONFIG keeps the
-                            ' project loaded before, and the alert check and queries below use
-                            ' that project's connection strings.
-                            LoadProjectConfig(If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.Guardata), validPROCNASAProjects(SatelliteKind.Guardata), _ProjectCode))
+                            ' When loading fails and CONFIG holds another project, an error is
+                            ' recorded for this satellite and the search moves on, so no query
+                            ' runs against the project loaded before.
+                            Dim SatelliteProject As Integer = If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.Guardata) AndAlso validPROCNASAProjects(SatelliteKind.Guardata) > 0, validPROCNASAProjects(SatelliteKind.Guardata), _ProjectCode)
+                            If Not LoadProjectConfig(SatelliteProject) AndAlso CStr(SatelliteProject) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Throw New Exception("No fue posible cargar el proyecto")
                             ' A non-Nothing alert skips this satellite without recording an error.
                             If MOD_Funciones.GetSatelliteAlert(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, "Satelital Guardata") Is Nothing Then
                                 Dim gMaestra As Entity.CLS_gMaestraInfo = New Business.CLS_gMaestraBAL().GetEntityObjectsByUUID(UUID)
@@ -192,7 +193,8 @@ Friend Module SatelliteModule
 
                         Case SatelliteKind.AuditaNet
 
-                            LoadProjectConfig(If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.AuditaNet), validPROCNASAProjects(SatelliteKind.AuditaNet), _ProjectCode))
+                            Dim SatelliteProject As Integer = If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.AuditaNet) AndAlso validPROCNASAProjects(SatelliteKind.AuditaNet) > 0, validPROCNASAProjects(SatelliteKind.AuditaNet), _ProjectCode)
+                            If Not LoadProjectConfig(SatelliteProject) AndAlso CStr(SatelliteProject) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Throw New Exception("No fue posible cargar el proyecto")
                             If MOD_Funciones.GetSatelliteAlert(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, "Satelital AuditaNET") Is Nothing Then
                                 Dim AuditaBAL As New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.CLS_gMaestraSAT_BAL()
                                 AuditaBAL.gMaestraDAL = New LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CLS_gMaestraSAT_DAL()
@@ -229,7 +231,8 @@ Friend Module SatelliteModule
 
                         Case SatelliteKind.ValidaNet
 
-                            LoadProjectConfig(If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.ValidaNet), validPROCNASAProjects(SatelliteKind.ValidaNet), _ProjectCode))
+                            Dim SatelliteProject As Integer = If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.ValidaNet) AndAlso validPROCNASAProjects(SatelliteKind.ValidaNet) > 0, validPROCNASAProjects(SatelliteKind.ValidaNet), _ProjectCode)
+                            If Not LoadProjectConfig(SatelliteProject) AndAlso CStr(SatelliteProject) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Throw New Exception("No fue posible cargar el proyecto")
                             If MOD_Funciones.GetSatelliteAlert(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, "Satelital ValidaNET") Is Nothing Then
                                 Dim ComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL()
                                 Dim oComprobante As CLS_ComprobanteInfo = Nothing
@@ -274,7 +277,8 @@ Friend Module SatelliteModule
                             End If
 
                         Case SatelliteKind.Facturak
-                            LoadProjectConfig(If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.Facturak), validPROCNASAProjects(SatelliteKind.Facturak), _ProjectCode))
+                            Dim SatelliteProject As Integer = If(validPROCNASAProjects IsNot Nothing AndAlso validPROCNASAProjects.ContainsKey(SatelliteKind.Facturak) AndAlso validPROCNASAProjects(SatelliteKind.Facturak) > 0, validPROCNASAProjects(SatelliteKind.Facturak), _ProjectCode)
+                            If Not LoadProjectConfig(SatelliteProject) AndAlso CStr(SatelliteProject) <> LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode Then Throw New Exception("No fue posible cargar el proyecto")
                             If MOD_Funciones.GetSatelliteAlert(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString, "Satelital Facturak") Is Nothing Then
                                 Dim ComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL()
                                 Dim oComprobante As CLS_ComprobanteInfo = Nothing
@@ -429,6 +433,7 @@ Friend Module SatelliteModule
             Dim oSeleccion As Form = New eFacturasWinForms.InvoiceXmlViewerForm(New CLS_ComprobanteInfo() With {.CFDXML = MyXML})
             oSeleccion.StartPosition = FormStartPosition.CenterParent
             oSeleccion.ShowDialog()
+            oSeleccion.Dispose()
 
             Return True
         Catch ex As Exception
@@ -526,6 +531,7 @@ Friend Module SatelliteModule
             Dim oSeleccion As Form = New eFacturasWinForms.InvoiceXmlViewerForm(New CLS_ComprobanteInfo() With {.CFDXML = MyXML})
             oSeleccion.StartPosition = FormStartPosition.CenterParent
             oSeleccion.ShowDialog()
+            oSeleccion.Dispose()
             Return True
         Catch ex As Exception
             Throw New Exception(String.Format("Error al ver el xml: {0}", ex.Message))
