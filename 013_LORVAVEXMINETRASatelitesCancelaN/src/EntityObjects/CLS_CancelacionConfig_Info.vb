@@ -60,7 +60,7 @@ Partial Public Class CLS_CancelacionConfig_Info
             ' Rewind to the first written byte; without this ReadToEnd starts at the end and
             ' returns an empty string.
             stream.Seek(0, SeekOrigin.Begin)
-            reader = New StreamReader(stream)
+            reader = New StreamReader(stream, encoding)
             Return reader.ReadToEnd()
         Finally
             If reader IsNot Nothing Then
@@ -178,7 +178,7 @@ Partial Public Class CLS_CancelacionConfig_Info
             ' The path is the temporary folder followed directly by fileName, with no separator
             ' added, so the folder setting must end in one. False overwrites any existing file
             ' instead of appending.
-            streamWriter = New StreamWriter(Config.PhysicalPath_TemporalPath & fileName, False, System.Text.Encoding.UTF8)
+            streamWriter = New StreamWriter(Config.PhysicalPath_TemporalPath & fileName, False, encoding)
             streamWriter.WriteLine(xml)
             streamWriter.Close()
         Finally
