@@ -39,7 +39,7 @@ Public Class CLS_Project
 
     Public Property ImportLibraryProgressTable As StepProgressTableDataTable
 
-    Private _Step As Integer
+    Private _Step As Integer = 1
 
     Public Property [Step]() As Integer
         Get
@@ -71,11 +71,11 @@ Public Class CLS_Project
         Dim steps As Integer = 14
         ' Step makes this method resumable. A block runs only while Step is at or below its
         ' number, and AventarDeTranscurre raises Step after each block finishes. A call that
-        ' throws leaves Step at the last completed step, so the next call repeats that step and
-        ' continues. For example, a throw in step 7 leaves Step at 6, and the retry starts at step
-        ' 6. After all 14 steps Step is 14, and it is reset here to 1 so that a later call runs
+        ' throws leaves Step at the step that failed, so the next call continues from that step.
+        ' For example, a throw in step 7 leaves Step at 7, and the retry starts at step
+        ' 7. After all 14 steps Step is 15, and it is reset here to 1 so that a later call runs
         ' everything again.
-        If [Step] >= steps Then [Step] = 1
+        If [Step] > steps Then [Step] = 1
 
         Dim paso As Integer = 1
 

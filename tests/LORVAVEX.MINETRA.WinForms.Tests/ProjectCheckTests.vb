@@ -2,7 +2,7 @@ Imports LORVAVEX.EVRERA.BusinessLayer
 
 ''' <summary>
 ''' The project check (Chk_Net.BusinessLayer.CLS_Project) that brings a project's databases up
-''' to date in numbered steps, and can be resumed from the last step done.
+''' to date in numbered steps, and can be resumed from the step that failed.
 ''' </summary>
 Public Class ProjectCheckTests
 
@@ -20,20 +20,21 @@ Public Class ProjectCheckTests
     End Sub
 
     <Fact>
-    Public Sub FailedCheckResumesAtTheLastStepDone()
+    Public Sub FailedCheckResumesAtTheStepThatFailed()
         Dim check As New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project()
         Dim config As CLS_Config99 = UnreachableProject()
 
         ' Steps 1 and 2 complete; step 3 (the connection) fails.
         Assert.ThrowsAny(Of Exception)(Sub() check.VerifyProjectDatabases(config))
-        Assert.Equal(2, check.Step)
+        Assert.Equal(3, check.Step)
         Assert.Equal(20, check.ProgressRow.Value)
         Assert.StartsWith("Paso 3 de 14", check.ProgressRow.Message)
 
-        ' The retry repeats step 2 and stops again at the connection.
+        ' The retry repeats no step done and stops again at the connection.
         Assert.ThrowsAny(Of Exception)(Sub() check.VerifyProjectDatabases(config))
         Assert.Equal(3, check.Step)
-        Assert.Equal(30, check.ProgressRow.Value)
+        Assert.Equal(20, check.ProgressRow.Value)
+        Assert.StartsWith("Paso 3 de 14", check.ProgressRow.Message)
     End Sub
 
 End Class
