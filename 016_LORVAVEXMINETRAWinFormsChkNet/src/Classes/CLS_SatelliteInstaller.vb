@@ -234,6 +234,9 @@ Namespace Classes
 
                     Try
                         Directory.GetAccessControl(Application.StartupPath())
+                        Dim testFile As String = Path.Combine(Application.StartupPath(), Path.GetRandomFileName())
+                        File.WriteAllText(testFile, String.Empty)
+                        File.Delete(testFile)
                         blnIsRunAsAdmin = True
                     Catch
                         blnIsRunAsAdmin = False
@@ -469,6 +472,7 @@ Namespace Classes
                             Me.CallBack = New CLS_BackgroundCallBack
                             Me.CallBack.RunMethod(New Thread(Sub() NameForm.DisableBottom()))
                         End If
+                        Return Result
                     End If
                 Catch ex As Exception
                     requirementProcess.CurrentStep = VerifySteps.Dependence
@@ -765,7 +769,7 @@ ExitMethod:
                     Dim DestinationFile As String = Path.Combine(DirectoryDestination, CStr(sourceFile.Name))
 
                     If String.Compare(filepath, DestinationFile, True) <> 0 Then
-                        If DeleteFileFromOrigin Then
+                        If DeleteFileFromOrigin OrElse CreateDirectoryIfEmpty Then
                             File.Delete(DestinationFile)
                         End If
                         If Not File.Exists(DestinationFile) Then
@@ -1077,9 +1081,9 @@ ExitMethod:
                                 Using myNewProcess As New Process()
 
                                     With myNewProcess
-                                        Dim executableFile As Object = New FileInfo(String.Format("{0}{1}", PathFiles.MainPath, argparams))
+                                        Dim executableFile As Object = New FileInfo(Path.Combine(PathFiles.MainPath, argparams))
                                         pi.FileName = executableFile.ToString()
-                                        pi.WorkingDirectory = executableFile.Directory
+                                        pi.WorkingDirectory = executableFile.DirectoryName
                                         pi.Arguments = arg
                                         .StartInfo = pi
                                         .StartInfo.UseShellExecute = False
@@ -1087,6 +1091,7 @@ ExitMethod:
                                         Dim cts As CancellationTokenSource
 
                                         .Start()
+                                        .BeginOutputReadLine()
                                         cts = New CancellationTokenSource
                                         Dim token As CancellationToken = cts.Token
                                         Dim pipeThread As Task
@@ -1836,8 +1841,6 @@ ExitMethod:
                 End If
                 If Not doBackup Then
                     DoBackupDB = False
-                Else
-                    DoBackupDB = True
                 End If
 
                 result = Processes.BackupDB(DoBackupDB)
@@ -1896,8 +1899,6 @@ ExitMethod:
                 End If
                 If Not doBackup Then
                     DoBackupDB = False
-                Else
-                    DoBackupDB = True
                 End If
 
                 result = Processes.BackupDB(DoBackupDB)
