@@ -54,9 +54,9 @@ Public Class CLS_HotelCompanyInfo
         End Get
         Set(value As String)
             ' The length is tested before trimming, so the limit counts surrounding spaces: " AB
-            ' " is 5 long and throws. "   " passes and stores an empty key. Nothing, empty or 5+
+            ' " is 5 long and throws. Nothing, empty, whitespace-only or 5+
             ' characters raise a plain Exception and are never cut short.
-            If (Not String.IsNullOrEmpty(value) AndAlso (value.Length > 0 AndAlso value.Length < 5)) Then
+            If (Not String.IsNullOrWhiteSpace(value) AndAlso (value.Length > 0 AndAlso value.Length < 5)) Then
                 _CveCia = value.Trim.ToUpper
             Else Throw New Exception("Debe asignar la cve de la compañía.")
             End If
