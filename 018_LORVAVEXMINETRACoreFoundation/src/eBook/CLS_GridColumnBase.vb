@@ -304,10 +304,10 @@ Public Class CLS_GridColumnBase
                                "Descripcion," &
                                "TipoCampo," &
                                "Configuracion," &
+                               "Obligatorio," &
                                "Longitud," &
                                "tabIndex," &
                                "Nombre," &
-                               "Obligatorio," &
                                "nombre_campo," &
                                "Campo_Padre," &
                                "Campo_Filtro," &
@@ -317,6 +317,7 @@ Public Class CLS_GridColumnBase
                                "Tabla_BNG," &
                                "Oculto," &
                                "ActualizaCheca," &
+                               "Duplicado," &
                                "Multiple," &
                                "SoloLecturaSiExiste," &
                                "SoloLectura," &
@@ -344,13 +345,14 @@ Public Class CLS_GridColumnBase
                                Me.ID_Plantilla & ", '" &
                                sqlEscape(_Nombre_Campo_BNG) & "', '" &
                                _Es_Campo_Llave_BNG & "', " &
-                               _Tabla_BNG & ", '" &
-                               _Oculto & "', " & "'" &
+                               _Tabla_BNG & ", " &
+                               _Oculto & ", " & "'" &
                                _ActualizaCheca & "', " & "'" &
                                _Duplicado & "', '" &
                                Me.Multiple & "', '" &
                                Me.SoloLectura & "', '" &
-                               _Relacional & "', '" &
+                               Me.SoloLectura & "', " &
+                               _Relacional & ", '" &
                                sqlEscape(_Nombre) & "', " & "'" &
                                sqlEscape(_Documentacion) & "', '" &
                                sqlEscape(_ValidacionEspecial) & "', '" &
@@ -376,6 +378,7 @@ Public Class CLS_GridColumnBase
                                "Nombre_Campo_BNG," &
                                "Es_Campo_Llave_BNG," &
                                "Tabla_BNG," &
+                               "Password," &
                                "Oculto," &
                                "ActualizaCheca," &
                                "tablaPassword," &
@@ -406,20 +409,22 @@ Public Class CLS_GridColumnBase
                                 sqlEscape(_Nombre_Campo_BNG) & "', '" &
                                 _Es_Campo_Llave_BNG & "', " &
                                 _Tabla_BNG & ", '" &
-                                sqlEscape(_Password) & "', '" &
-                                _Oculto & "', '" &
+                                sqlEscape(_Password) & "', " &
+                                _Oculto & ", '" &
                                 _ActualizaCheca & "', " &
                                 _TablaPassword & ", '" &
                                 sqlEscape(_WebService) & "', '" &
                                 _Duplicado & "', '" &
+                                _Multiple & "', '" &
                                 _SoloLectura & "', '" &
-                                _Relacional & "', '" &
+                                _SoloLectura & "', " &
+                                _Relacional & ", '" &
                                 sqlEscape(_Nombre) & "', '" &
                                 sqlEscape(_Documentacion) & "', '" &
                                 sqlEscape(_ValidacionEspecial) & "', '" &
                                 sqlEscape(_FuncionEspecial) & "', '" &
                                 _FuncionAutomatica & "', '" &
-                                sqlEscape(_DefValue) & "', " &
+                                sqlEscape(_DefValue) & "', " & IIf(_Totalizable, 1, 0) & ", " &
                                 _EnvironmentVariable & ", '" &
                                 sqlEscape(_DisplayFormat) & "', '" &
                                 sqlEscape(Me.FunctionInParameters) & "', '" &
@@ -429,7 +434,7 @@ Public Class CLS_GridColumnBase
                     Case "CHECKBOX"
 
                         If Not _Letra.Trim = String.Empty AndAlso Char.IsLetter(_Letra.Chars(0)) Then
-                            sql = "SELECT COUNT(*) FROM tbc_book_grid WHERE Letra = '" & sqlEscape(_Nombre.Trim) & "' AND bitKey = " & _ID_Plantilla & ";"
+                            sql = "DECLARE @Existentes INT; SELECT @Existentes = COUNT(*) FROM tbc_book_grid WHERE Letra = '" & sqlEscape(_Nombre.Trim) & "' AND bitKey = " & _ID_Plantilla & ";"
                             sql &= "INSERT INTO tbc_book_grid(bitkey," &
                                 "Descripcion," &
                                 "Obligatorio," &
@@ -449,6 +454,7 @@ Public Class CLS_GridColumnBase
                                 "Formula," &
                                 "Letra," &
                                 "OrdenCalculo," &
+                                "Duplicado," &
                                 "SoloLecturaSiExiste," &
                                 "Relacional," &
                                 "NombreCampoBDD," &
@@ -474,15 +480,16 @@ Public Class CLS_GridColumnBase
                                 sqlEscape(_Campo_Padre) & "', '" &
                                 sqlEscape(_Campo_Filtro) & "', " &
                                 _ID_Plantilla & ", '" &
-                                sqlEscape(_Nombre_Campo_BNG) & "', '" & sqlEscape(_Es_Campo_Llave_BNG) & "', " & _Tabla_BNG & ", '" &
-                                _Oculto & "', '" &
+                                sqlEscape(_Nombre_Campo_BNG) & "', '" & sqlEscape(_Es_Campo_Llave_BNG) & "', " & _Tabla_BNG & ", " &
+                                _Oculto & ", '" &
                                 _ActualizaCheca & "', '" &
+                                _Multiple & "', '" &
                                 sqlEscape(_Formula) & "', '" &
                                 sqlEscape(_Letra) & "', " &
                                 _OrdenCalculo & ", '" &
                                 _Duplicado & "', '" &
-                                _SoloLectura & "', '" &
-                                _Relacional & "', '" &
+                                _SoloLectura & "', " &
+                                _Relacional & ", '" &
                                 sqlEscape(_Nombre) & "', '" &
                                 sqlEscape(_Documentacion) & "', '" &
                                 sqlEscape(_ValidacionEspecial) & "', '" &
@@ -505,7 +512,7 @@ Public Class CLS_GridColumnBase
                     RowsAffected = SqlHelper.ExecuteScalar(sql, CONFIG.CONN_STRING_BOOK)
                 End If
             Else
-                MessageBox.Show(String.Format("La columna '{0}' tiene una descripción que esta dentro de las reservadas, solo lectura o no permitidas para este tipo de campo.{1}Por favor seleccione una diferente.", _Descripcion.Trim), "Importante", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(String.Format("La columna '{0}' tiene una descripción que esta dentro de las reservadas, solo lectura o no permitidas para este tipo de campo.{1}Por favor seleccione una diferente.", _Descripcion.Trim, vbCrLf), "Importante", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
             Return RowsAffected
         Catch ex As Exception
@@ -522,7 +529,7 @@ Public Class CLS_GridColumnBase
                     sql = "UPDATE tbc_book_grid SET" &
                            " Descripcion = '" & sqlEscape(Me.Descripcion) & "'," &
                            " Longitud = " & Me.Longitud & "," &
-                           " TipoCampo = " & Me.Width & "," &
+                           " TipoCampo = " & IIf(_TipoCampo.Trim.ToUpper = "LISTBOX" OrElse _TipoCampo.Trim.ToUpper = "LINKTABLE1", "'Y'", "'N'") & "," &
                            " Obligatorio = '" & Me.Obligatorio & "'," &
                            " Configuracion = " & Me.Configuracion & "," &
                            " tabIndex = " & Me.TabIndex & "," &
