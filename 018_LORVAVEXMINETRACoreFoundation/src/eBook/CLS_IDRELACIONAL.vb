@@ -11,8 +11,7 @@ Public Class CLS_IDRELACIONAL
 
 
     ''' <summary>
-    ''' Failures are shown in a message box and not rethrown, so the caller cannot tell whether the
-    ''' insert happened.
+    ''' Failures are shown in a message box and then rethrown to the caller.
     ''' </summary>
     Public Shared Sub GUARDAR_(ByVal CVE_BLOQ As Int32, ByVal NUM_DOC As Int32)
 
@@ -45,6 +44,7 @@ Public Class CLS_IDRELACIONAL
 
         Catch ex As System.Exception
             System.Windows.Forms.MessageBox.Show("AL hacer el cambio en la CVE_ENC del Libro. " + ex.Message)
+            Throw
         Finally
 
             ' Runs after Return too; null checks cover a failed constructor.
@@ -56,7 +56,7 @@ Public Class CLS_IDRELACIONAL
 
     End Sub
     ''' <summary>
-    ''' Sets CVE_ENC for the block and document pair; errors are only shown, never rethrown.
+    ''' Sets CVE_ENC for the block and document pair; errors are shown and then rethrown.
     ''' </summary>
     Public Shared Sub ACTUALIZAR_(ByVal CVE_BLOQ As Int32, ByVal NUM_DOC As Int32, ByVal CVE_ENC As Int32)
 
@@ -88,6 +88,7 @@ Public Class CLS_IDRELACIONAL
 
         Catch ex As System.Exception
             System.Windows.Forms.MessageBox.Show("Al actualizar el RECUADRO del libro. " + ex.Message)
+            Throw
         Finally
 
             If MI_CONEXION IsNot Nothing Then MI_CONEXION.Close()
