@@ -68,8 +68,9 @@ Public Class CLS_EmployeeInfo
     Private _fechaInicioRelLaboral As String = String.Empty
     Public Property FechaInicioRelLaboral As Date
         Get
-            ' The backing field starts empty, so reading this before any assignment makes CDate
-            ' fail with an InvalidCastException. Set the date first.
+            ' The backing field starts empty, so reading this before any assignment returns the
+            ' default date.
+            If String.IsNullOrEmpty(_fechaInicioRelLaboral) Then Return Date.MinValue
             Return CDate(_fechaInicioRelLaboral)
         End Get
         Set(value As Date)
