@@ -318,7 +318,7 @@ Namespace eBook.EntityObjects.Facturak
         ''' CxC_FacturakStandard.
         ''' </summary>
         Public Property idCxCProcesoDeContabilizacion As Integer = 0
-        Public Property SeriePAGDefault As String = NameOf(SeriePAGDefault)
+        Public Property SeriePAGDefault As String = String.Empty
         Public Property TipoPagoClientes As eTipoClientePago = eTipoClientePago.DefaultC
         Public Property CorreosPago As String = String.Empty
         ''' <summary>
