@@ -77,17 +77,17 @@ Public Class DBF
     Public Shared Function ExecuteDataTable(ByVal Connection As OleDbConnection, ByVal Query As String, ByRef ProgressMaximum As Integer, ByRef ProgressValue As Integer) As DataTable
         Dim DT As DataTable = Nothing
         Try
-            ' Keeps the query text from the first "FROM" (any case) onward. For example, "SELECT a
-            ' FROM t WHERE x=1" becomes "SELECT COUNT(*) FROM t WHERE x=1". With no FROM, InStr
-            ' gives 0, Mid rejects a start of 0, and the whole call fails before the data query
+            ' Counts the rows of the whole query used as a derived table. For example, "SELECT a
+            ' FROM t WHERE x=1" becomes "SELECT COUNT(*) FROM (SELECT a FROM t WHERE x=1)". A query
+            ' the provider cannot count this way makes the whole call fail before the data query
             ' runs.
-            Dim sql As String = "SELECT COUNT(*) " + Mid(Query, InStr(Query.ToUpper, "FROM"))
+            Dim sql As String = "SELECT COUNT(*) FROM (" + Query + ")"
             ' A failure of this count aborts the load, and the data query never runs.
             Dim Length As Integer = ExecuteScalar(Connection, sql)
             ProgressMaximum = Length
             ProgressValue = 0
             Using sqlCmd As New OleDbCommand(Query, Connection)
-                Dim sdr As OleDbDataReader = sqlCmd.ExecuteReader
+                Using sdr As OleDbDataReader = sqlCmd.ExecuteReader
                 Dim schemaTable As DataTable = sdr.GetSchemaTable()
                 Dim DtRow As DataRow
                 If schemaTable IsNot Nothing AndAlso schemaTable.Rows.Count > 0 Then
@@ -117,6 +117,7 @@ Public Class DBF
                     End While
                 End If
                 sdr.Close()
+                End Using
             End Using
             Return DT
         Catch ex As Exception
@@ -187,8 +188,9 @@ Public Class DBF
         Dim DT As DataTable = Nothing
         Try
             Using sqlCmd As New OleDbCommand(Query, Connection)
-                Dim sdr As OleDbDataReader = sqlCmd.ExecuteReader
-                DT = sdr.GetSchemaTable()
+                Using sdr As OleDbDataReader = sqlCmd.ExecuteReader
+                    DT = sdr.GetSchemaTable()
+                End Using
             End Using
         Catch ex As Exception
 
