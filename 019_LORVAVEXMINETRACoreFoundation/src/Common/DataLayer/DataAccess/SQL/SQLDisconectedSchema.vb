@@ -13,11 +13,11 @@ Public Class SQLDisconectedSchema
         Try
             If (SelectStatement IsNot Nothing AndAlso SelectStatement.Trim() <> String.Empty) AndAlso (ConnectionString IsNot Nothing AndAlso ConnectionString.Trim() <> String.Empty) Then
 
-                Dim connection As New SqlClient.SqlConnection(ConnectionString)
+                Using connection As New SqlClient.SqlConnection(ConnectionString)
                 connection.Open()
 
                 Dim command As New SqlCommand(SelectStatement, connection)
-                Dim reader As SqlDataReader = command.ExecuteReader()
+                Using reader As SqlDataReader = command.ExecuteReader()
 
                 Dim DTSchema As DataTable = reader.GetSchemaTable()
 
@@ -65,6 +65,8 @@ Public Class SQLDisconectedSchema
                     Throw New Exception("There was an error with the connection to the Midas Database, the database don't response a valid Schema")
 
                 End If
+                End Using
+                End Using
             Else
 
                 Throw New Exception("No ConnectionString or Select statement was given, please verify if your face errors on the code")
@@ -89,16 +91,21 @@ Public Class SQLDisconectedSchema
 
             If (SelectStatement IsNot Nothing AndAlso SelectStatement.Trim() <> String.Empty) AndAlso (ConnectionString IsNot Nothing AndAlso ConnectionString.Trim() <> String.Empty) Then
 
-                Dim connection As New SqlClient.SqlConnection(ConnectionString)
+                Using connection As New SqlClient.SqlConnection(ConnectionString)
                 connection.Open()
 
-                Dim command_Max As New SqlCommand("SELECT COUNT(*) " & Mid(SelectStatement, InStr(SelectStatement.Trim().ToUpper(), "FROM")), connection)
+                Dim command_Max As New SqlCommand(SelectStatement, connection)
 
-                ProgressMaximum = CInt(command_Max.ExecuteScalar())
+                ProgressMaximum = 0
+                Using reader_Max As SqlDataReader = command_Max.ExecuteReader()
+                    While reader_Max.Read()
+                        ProgressMaximum += 1
+                    End While
+                End Using
                 ProgressValue = 0
 
                 Dim command As New SqlCommand(SelectStatement, connection)
-                Dim reader As SqlDataReader = command.ExecuteReader()
+                Using reader As SqlDataReader = command.ExecuteReader()
                 Dim DTSchema As DataTable = reader.GetSchemaTable()
 
                 If DTSchema IsNot Nothing Then
@@ -148,6 +155,8 @@ Public Class SQLDisconectedSchema
                     Throw New Exception("There was an error with the connection to the Midas Database, the database don't response a valid Schema")
 
                 End If
+                End Using
+                End Using
             Else
 
                 Throw New Exception("No ConnectionString or Select statement was given, please verify if your face errors on the code")
@@ -291,7 +300,7 @@ Public Class SQLDisconectedSchema
 
             If Not String.IsNullOrEmpty(SPName) AndAlso Not String.IsNullOrEmpty(ConnectionString) Then
 
-                Dim SqlConection As New SqlConnection(ConnectionString)
+                Using SqlConection As New SqlConnection(ConnectionString)
                 SqlConection.Open()
 
                 Dim SqlCommand As New SqlCommand(SPName, SqlConection)
@@ -311,7 +320,7 @@ Public Class SQLDisconectedSchema
 
                 End If
 
-                Dim reader As SqlDataReader = SqlCommand.ExecuteReader()
+                Using reader As SqlDataReader = SqlCommand.ExecuteReader()
 
                 Dim DTSchema As DataTable = reader.GetSchemaTable()
 
@@ -359,6 +368,8 @@ Public Class SQLDisconectedSchema
                     Throw New Exception("There was an error with the connection to the Midas Database, the database don't response a valid Schema")
 
                 End If
+                End Using
+                End Using
             Else
 
                 Throw New Exception("No ConnectionString or Select statement was given, please verify if your face errors on the code")
@@ -388,7 +399,7 @@ Public Class SQLDisconectedSchema
 
             If Not String.IsNullOrEmpty(SPName) AndAlso Not String.IsNullOrEmpty(ConnectionString) Then
 
-                Dim SqlConection As New SqlConnection(ConnectionString)
+                Using SqlConection As New SqlConnection(ConnectionString)
                 SqlConection.Open()
 
                 Dim SQLResult As Object
@@ -413,6 +424,7 @@ Public Class SQLDisconectedSchema
                 SqlConection.Dispose()
 
                 Return SQLResult
+                End Using
 
             Else
 
