@@ -83,7 +83,7 @@ Public Class SQLFunctions
             Dim nombreLogLog As String = dtInfoBackUp.Rows(1)("PhysicalName").ToString.Trim
 
             Dim query As String = "RESTORE DATABASE [" & Replace(nombreBase, "]", "]]") & "] FROM DISK ='" & Replace(archivoBAK, "'", "''") & "' WITH FILE = 1, MOVE N'" & Replace(nombreDataLog, "'", "''") & "' TO N'" & Replace(directRestauro & nombreBase, "'", "''") & ".mdf', MOVE N'" & Replace(nombreLogLog, "'", "''") & "' TO N'" & Replace(directRestauro & nombreBase, "'", "''") & "_log.ldf', NOUNLOAD, REPLACE, STATS = 10"
-            SQLDisconectedSchema.ExecuteNonQuery(query, ConnectionString)
+            SQLDisconectedSchema.ExecuteNonQuery(query, ConnectionString, 0)
 
             Return True
 
