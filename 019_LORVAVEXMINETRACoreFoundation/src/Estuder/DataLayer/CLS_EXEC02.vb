@@ -67,7 +67,7 @@ Public Class CLS_EXEC02
         Try
             If ExeConfig IsNot Nothing Then
                 With ExeConfig
-                    Dim lintResult As Integer = CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("UPDATE EXEC02 SET GRP1 = '{0}', PATH = '{1}', ICON = '{2}' WHERE Id = {3}", Funciones.sqlEscape(.OptionType), Funciones.sqlEscape(.Path), Funciones.sqlEscape(.Icon), .Id), ConnectionString))
+                    Dim lintResult As Integer = CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("UPDATE EXEC02 SET GRP1 = '{0}', PATH = '{1}', ICON = '{2}' WHERE Id = {3} SELECT @@ROWCOUNT", Funciones.sqlEscape(.OptionType), Funciones.sqlEscape(.Path), Funciones.sqlEscape(.Icon), .Id), ConnectionString))
                     Return lintResult
                 End With
             Else
@@ -89,7 +89,7 @@ Public Class CLS_EXEC02
         Try
             If ExeConfig IsNot Nothing Then
                 With ExeConfig
-                    Dim lintResult As Integer = CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("DELETE FROM EXEC02 WHERE Id = {0}", .Id), ConnectionString))
+                    Dim lintResult As Integer = CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("DELETE FROM EXEC02 WHERE Id = {0} SELECT @@ROWCOUNT", .Id), ConnectionString))
                     Return lintResult
                 End With
             Else
