@@ -88,7 +88,7 @@ Namespace Estuder.DataLayer
                 If Not ProductInfo Is Nothing Then
                     With ProductInfo
                         consulta = New StringBuilder
-                        consulta.Append($"INSERT INTO {ENT.CLS_ProductInfo.TABLE_NAME} ({ENT.CLS_ProductInfo.FN.EstuderVersion} ")
+                        consulta.Append($"INSERT INTO {ENT.CLS_ProductInfo.TABLE_NAME} ({ENT.CLS_ProductInfo.FN.EstuderVersion}) ")
                         ' Single quotes are doubled so the text stays inside the SQL literal, for
                         ' example O'1 becomes 'O''1'. A Nothing version is written as an empty
                         ' string.
