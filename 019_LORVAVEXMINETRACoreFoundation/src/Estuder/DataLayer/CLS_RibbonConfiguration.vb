@@ -275,7 +275,7 @@ inner join [RIBBON_CONFIG] p on(p.[FN_Id] = e.[FN_Parent_Id]){vbCrLf}"
           Dim result As String = SqlHelper.ExecuteScalar(String.Format("select top 1 [" & FN_CODE & "] from [" & TABLE & "] where [" & FN_ITEM_ID & "] = {0}", ItemId), Me.ConnectionString)
           Return result
         Else
-          Return False
+          Return Nothing
         End If
       Catch ex As Exception
         Throw New Exception($"Error FindProgramCodeItem: {ex.Message}")
