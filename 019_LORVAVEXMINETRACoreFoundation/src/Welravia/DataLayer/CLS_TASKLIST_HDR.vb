@@ -64,16 +64,16 @@ Namespace Welravia.DataLayer
         End Function
 
         ''' <summary>
-        ''' Rewrites every column of the row whose Id matches, including CreationUser. CreationDate
-        ''' is reset to the server time on each update.
+        ''' Rewrites the editable columns of the row whose Id matches. CreationDate and CreationUser
+        ''' keep their stored values. Returns the number of rows updated.
         ''' </summary>
         Public Function Update(TaskListInfo As CLS_TaskListInfo) As Integer
             Try
                 If Not TaskListInfo Is Nothing Then
                     With TaskListInfo
                         Dim Id As Integer = SqlHelper.ExecuteScalar(String.Format("UPDATE FWK_TaskList SET Code = '{0}', Name = '{1}', Description = '{2}', EnabledStatus = {3}, " _
-                                                                                  + "CreationDate = GETDATE(), CreationUser = '{4}', CurrentStep = {5}, IsSilenceMode = {6} " _
-                                                                                  + "WHERE Id = {7};",
+                                                                                  + "CurrentStep = {5}, IsSilenceMode = {6} " _
+                                                                                  + "WHERE Id = {7}; SELECT @@ROWCOUNT;",
                                                                                   PROCNASA.Funciones.sqlEscape(.Code),
                                                                                   PROCNASA.Funciones.sqlEscape(.Name),
                                                                                   PROCNASA.Funciones.sqlEscape(.Description),
