@@ -67,10 +67,10 @@ Namespace eBOOK.DataLayer
                 ' Id is not listed. The database assigns it, and Insert reads it back.
                 sbInsert.Append(String.Format("INSERT INTO Bitacora ({0}, {1}, {2}", "LogDate", "Message", "LogType"))
                 sbInsert.Append((String.Format(", {0}) VALUES (", "User_Id")))
-                ' LogDate is sent as day/month/year text. For example, 3 February 2024 14:05:00
-                ' becomes '03/02/2024 14:05:00', and the server's date settings decide how that
-                ' text is read. Only Message goes through sqlEscape.
-                sbInsert.Append(String.Format("'{0}', '{1}', {2}", Format(Bitacora.LogDate, "dd/MM/yyyy HH:mm:ss"), PROCNASA.Funciones.sqlEscape(Bitacora.Message), Bitacora.LogType))
+                ' LogDate is sent as ISO 8601 text. For example, 3 February 2024 14:05:00
+                ' becomes '2024-02-03T14:05:00', which the server reads the same way whatever
+                ' its date settings. Only Message goes through sqlEscape.
+                sbInsert.Append(String.Format("'{0}', '{1}', {2}", Bitacora.LogDate.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), PROCNASA.Funciones.sqlEscape(Bitacora.Message), Bitacora.LogType))
                 sbInsert.Append(String.Format(", {0})", Bitacora.UserId))
                 Return sbInsert.ToString
             Catch ex As Exception
@@ -101,10 +101,9 @@ Namespace eBOOK.DataLayer
             Dim s As String = String.Empty
             Try
                 Dim sbUpdate As New System.Text.StringBuilder
-                ' Here LogDate is converted with VB's default Date-to-String conversion, which
-                ' depends on the current culture, not on the explicit format used by the insert
+                ' Here LogDate is sent as ISO 8601 text, the same format used by the insert
                 ' script.
-                sbUpdate.Append(String.Format("Update Bitacora set {0} = '{1}'", "LogDate", Bitacora.LogDate))
+                sbUpdate.Append(String.Format("Update Bitacora set {0} = '{1}'", "LogDate", Bitacora.LogDate.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)))
                 sbUpdate.Append(String.Format(", {0} = '{1}'", "Message", PROCNASA.Funciones.sqlEscape(Bitacora.Message)))
                 sbUpdate.Append(String.Format(", {0} = '{1}'", "LogType", Bitacora.LogType))
                 sbUpdate.Append(String.Format(", {0} = '{1}'", "User_Id", Bitacora.UserId))
@@ -122,7 +121,7 @@ Namespace eBOOK.DataLayer
             Try
                 ' A Nothing argument is rejected before any SQL is built.
                 If (Bitacora IsNot Nothing) Then
-                    Dim Rows As Integer = CInt(CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("{0}", GetUpdateScript(Bitacora)), PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
+                    Dim Rows As Integer = CInt(CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("{0}; SELECT @@ROWCOUNT", GetUpdateScript(Bitacora)), PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
                     Return Rows
                 Else
                     Throw New Exception("El objeto esta vacio")
