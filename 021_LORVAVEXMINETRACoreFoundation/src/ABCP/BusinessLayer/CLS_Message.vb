@@ -66,6 +66,7 @@ Namespace ABCP.BusinessLayer
                 If Not objDestination Is Nothing Then
                     If CLS_Email.IsValidEmailAddress(objDestination.Email) AndAlso objDestination.UseMail Then
                         CLS_Email.SendNotificationEmail(EstuderConfigurationInfo.SmtpServer, EstuderConfigurationInfo.SmtpPort, EstuderConfigurationInfo.SmtpLogin, EstuderConfigurationInfo.SmtpPass, EstuderConfigurationInfo.SmtpSSL, EstuderConfigurationInfo.SmtpLogin, objDestination.Email, FlagInfo.ScheduleCode, FlagInfo.Asunto, FlagInfo.Message, FlagInfo.InitialDate, FlagInfo.FinalDate, FlagInfo.Ubicacion)
+                        Return True
                     End If
                 End If
             End If
@@ -146,6 +147,7 @@ Namespace ABCP.BusinessLayer
         Public Function SendByMail(SmtpServer As String, SmtpPort As String, SmtpLogin As String, SmtpPass As String, StrFrom As String, DisplayNameFrom As String, StrTo As List(Of String), StrSubject As String, StrMessage As String, HighPriority As Boolean, UseHTML As Boolean, AttachFileList As List(Of String), EnableSSL As Boolean) As Boolean
             Try
                 CLS_Email.SendEmailMessage(SmtpServer, CInt(SmtpPort), SmtpLogin, SmtpPass, StrFrom, DisplayNameFrom, StrTo, StrSubject, StrMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
+                Return True
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try
