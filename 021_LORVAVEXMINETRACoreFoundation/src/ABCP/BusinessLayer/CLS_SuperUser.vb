@@ -79,7 +79,7 @@ Namespace ABCP.BusinessLayer
             Dim DataUser As CLS_SuperUserInfo = Nothing
             If DataUser Is Nothing Then
                 DataUser = New CLS_SuperUserInfo
-                DataUser.Id = 1
+                DataUser.Id = 0
                 DataUser.ChiefId = 1
                 DataUser.Code = String.Empty
                 ' Access on all seven weekdays, days 1 to 31, and hours from 00:00 to 23:59 of the
