@@ -48,7 +48,7 @@ Public Class CLS_ClientConfiguration
                     ' NotDefinedValue is the marker that the published-name lookups read as "no
                     ' image".
                     oConfig.ImageName = My.Resources.NotDefinedValue
-                    oCONFIG99DataLayer.Update(oConfig)
+                    Return oCONFIG99DataLayer.Update(oConfig)
                 End If
             End If
 
@@ -155,7 +155,7 @@ Public Class CLS_ClientConfiguration
                     Dim LogoFileData() As Byte = New Byte(-1) {}
                     oConfig.LogoFileData = LogoFileData
                     oConfig.LogoFileName = My.Resources.NotDefinedValue
-                    oCONFIG99DataLayer.Update(oConfig)
+                    Return oCONFIG99DataLayer.Update(oConfig)
                 End If
             End If
 
