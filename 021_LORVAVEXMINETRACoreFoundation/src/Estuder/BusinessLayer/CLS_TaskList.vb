@@ -211,12 +211,13 @@ Public Class CLS_TaskList
             ltaskDet = Me.ListDetail(step_)
             ltaskDet.ExecutionStatus = runStatus
             ltaskDet.LastExecution = Now()
-            b.Update(ltaskDet)
+            Dim result As Int32 = b.Update(ltaskDet)
             newDate = ltaskDet.LastExecution
             desc = ltaskDet.ItemDescription
             ' origin 1 is logged as LogExecuteStep; any other value is logged as
             ' LogExecuteStepSeq.
             insertLogEntry(IIf(origin = 1, CLS_TaskList.LogExecuteStep, CLS_TaskList.LogExecuteStepSeq), "Ejecuta tarea: " & desc, itemId, desc, step_, runStatus)
+            Return result
 
 
         Catch ex As Exception
@@ -377,13 +378,14 @@ Public Class CLS_TaskList
                         b.Delete(itemSearch.TaskListId, itemSearch.ItemOrder)
                     End If
                 Next
+                Me.ListDetail.Clear()
 
             End If
 
 
             ' Unlike InsertTaskList, every slot is written here, including those whose MenuItems
             ' entry is Nothing; for those, ItemId keeps its default. New entries are appended, and
-            ' earlier entries stay in ListDetail.
+            ' earlier entries are removed from ListDetail first.
             For idx = 0 To MenuItems.Length - 1
 
                 newItem = New CLS_TaskItemInfo
@@ -438,6 +440,7 @@ Public Class CLS_TaskList
 
                 If TaskList.Id = 0 Then
                     TaskList.Id = es.Insert(Me.TaskList)
+                    Me.Id = TaskList.Id
                 Else
                     es.Update(Me.TaskList)
                 End If
