@@ -355,9 +355,9 @@ Namespace eBook.BusinessLayer
 
                         'Guardamos el Libro para que las modificaciones queden afirmadas
                         Try
-                            ' A new instance takes its connection string from the global config,
-                            ' not from Me.ConnectionString.
-                            Dim BookBl As New CLS_Book
+                            ' The new instance uses Me.ConnectionString, so the save goes to the
+                            ' same database this instance reads from.
+                            Dim BookBl As New CLS_Book With {.ConnectionString = Me.ConnectionString}
                             ' A failed save is swallowed so that the structure check below still
                             ' runs.
                             BookBl.Save(BookDb)
