@@ -1074,8 +1074,8 @@ Public Class CLS_DashBoard
     ''' Expands one level key into presentation rows. The key is split into parts that line up by
     ''' position with LevelColumns, and it must have no more parts than there are level columns. A
     ''' key with every level filled and a stored snapshot prints one row from that snapshot.
-    ''' Otherwise the workspace table is queried, one row is printed per distinct result, and each
-    ''' result is also added into the running total. Needs WorkSpaceId &gt; 0 and every level column
+    ''' Otherwise the workspace table is queried, one row is printed per child with its data
+    ''' columns summed, and each result is also added into the running total. Needs WorkSpaceId &gt; 0 and every level column
     ''' present in the workspace table schema.
     ''' </summary>
     Private Sub BuildText(ByVal nivel_d As String, ByVal encabezado As String, ByVal departamento As String, ByVal nivel_d_dt As DataTable, ByVal initial_presentation_ds As DataSet, ByVal stored_procedure_ds As DataSet)
@@ -1138,8 +1138,10 @@ Public Class CLS_DashBoard
                             str3 = str3 & Me.LevelColumns(Me.LevelColumns.Count - 1).ColumnName.Trim & " AS Encabezado"
                         End If
                         Dim columnsString As String = String.Empty
+                        Dim groupString As String = String.Empty
                         Dim c As Integer
                         For c = 0 To Me.LevelColumns.Count - 1
+                            groupString = groupString & IIf(groupString = String.Empty, Me.LevelColumns(c).ColumnName.Trim, ", " & Me.LevelColumns(c).ColumnName.Trim)
                             ' NivelD joins every level column with '-', for example Cta + '-' +
                             ' SubCta AS NivelD.
                             columnsString = columnsString & IIf(columnsString.Trim = String.Empty, Me.LevelColumns(c).ColumnName.Trim, " + '-' + " & Me.LevelColumns(c).ColumnName.Trim)
@@ -1147,12 +1149,15 @@ Public Class CLS_DashBoard
                         If columnsString.Trim <> String.Empty Then
                             str3 = str3 & ", " & columnsString & " AS NivelD"
                         End If
+                        If Me.LevelColumns(Me.LevelColumns.Count - 1).DescriptionColumn.Trim <> String.Empty Then
+                            groupString = groupString & ", " & Me.LevelColumns(Me.LevelColumns.Count - 1).DescriptionColumn.Trim
+                        End If
                         For Each column In table.Columns
-                            str3 = str3 & IIf(str3.Trim <> String.Empty, ", " & column.ColumnName, column.ColumnName)
+                            str3 = str3 & IIf(str3.Trim <> String.Empty, ", SUM(" & column.ColumnName & ") AS " & column.ColumnName, "SUM(" & column.ColumnName & ") AS " & column.ColumnName)
                         Next
-                        ' DISTINCT is applied over the data columns without summing them, so each
-                        ' distinct combination of values gives its own row.
-                        table = SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT DISTINCT " & str3 & " FROM " & Me.WorkSpace.TableName & " WHERE " & str, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                        ' Each data column is summed and grouped by the level columns, so each
+                        ' child gives one row.
+                        table = SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT DISTINCT " & str3 & " FROM " & Me.WorkSpace.TableName & " WHERE " & str & " GROUP BY " & groupString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
                         If (Not table Is Nothing) AndAlso (table.Rows.Count > 0) Then
                             For Each resultRow As DataRow In table.Rows
                                 Dim rowTable As DataTable = Me._acumulator.Clone
@@ -1203,10 +1208,10 @@ Public Class CLS_DashBoard
                 For Each column In data2.Columns
                     Try
                         dr(column.ColumnName.Trim) = IIf((Not IsDBNull(data2.Rows(0)(column.ColumnName.Trim)) AndAlso Not Double.IsNaN(CDbl(data2.Rows(0)(column.ColumnName.Trim)))), data2.Rows(0)(column.ColumnName.Trim), 0)
-                        ' The divisor check uses CInt, which rounds, so a base between -0.5 and
+                        ' The divisor check rounds, so a base between -0.5 and
                         ' 0.5 counts as zero and gives a percentage of 0. A missing or non-numeric
                         ' base also gives 0.
-                        If Not IsDBNull(data2.Rows(0)(column.ColumnName.Trim)) AndAlso IsNumeric(data2.Rows(0)(column.ColumnName.Trim)) AndAlso (Not data1 Is Nothing) AndAlso (data1.Rows.Count > 0) AndAlso Not IsDBNull(data1.Rows(0)(column.ColumnName.Trim)) AndAlso IsNumeric(data1.Rows(0)(column.ColumnName.Trim)) AndAlso (CInt(data1.Rows(0)(column.ColumnName.Trim)) <> 0) Then
+                        If Not IsDBNull(data2.Rows(0)(column.ColumnName.Trim)) AndAlso IsNumeric(data2.Rows(0)(column.ColumnName.Trim)) AndAlso (Not data1 Is Nothing) AndAlso (data1.Rows.Count > 0) AndAlso Not IsDBNull(data1.Rows(0)(column.ColumnName.Trim)) AndAlso IsNumeric(data1.Rows(0)(column.ColumnName.Trim)) AndAlso (Math.Round(CDbl(data1.Rows(0)(column.ColumnName.Trim))) <> 0) Then
                             dr(column.ColumnName.Trim & GLOBAL_VAR_PERCENT_COL) = (data2.Rows(0)(column.ColumnName.Trim) / data1.Rows(0)(column.ColumnName.Trim))
                         Else
                             dr(column.ColumnName.Trim & GLOBAL_VAR_PERCENT_COL) = 0
@@ -1360,14 +1365,14 @@ Public Class CLS_DashBoard
                             Dim row_dr As DataRow
                             Dim col_dr As DataColumn
                             For Each col_dr In Me._acumulator.Columns
-                                If IsDBNull(rowdr(col_dr.ColumnName.Trim)) = False AndAlso IsNumeric(rowdr(col_dr.ColumnName.Trim)) AndAlso CInt(rowdr(col_dr.ColumnName.Trim)) <> 0 Then
+                                If IsDBNull(rowdr(col_dr.ColumnName.Trim)) = False AndAlso IsNumeric(rowdr(col_dr.ColumnName.Trim)) AndAlso Math.Round(CDbl(rowdr(col_dr.ColumnName.Trim))) <> 0 Then
                                     Dim rowTable As DataTable = Me.Acumulator.Clone
                                     row_dr = rowTable.NewRow
                                     For Each cdr As DataColumn In rowTable.Columns
                                         row_dr(cdr.ColumnName.Trim) = rowdr(cdr.ColumnName.Trim)
                                     Next
                                     rowTable.Rows.Add(row_dr)
-                                    DrillDown = Me.GetDrillDownTable(rowdr("NivelD").ToString.Trim, Depto, rowTable, rowdr("Encabezado").ToString.Trim)
+                                    DrillDown = Me.GetDrillDownTable(valAcum & GLOBAL_PC_SEPARATOR & rowdr("NivelD").ToString.Trim, Depto, rowTable, rowdr("Encabezado").ToString.Trim)
                                     Return DrillDown
                                 End If
                             Next
