@@ -186,7 +186,7 @@ Namespace eBook.BusinessLayer
                 Dim file As IO.FileInfo = fInfo
                 ' A missing file throws instead of returning an Id.
                 If (file.Exists) Then
-                    Dim fs As IO.FileStream = New IO.FileStream(file.FullName, IO.FileMode.Open, IO.FileAccess.Read)
+                    Using fs As IO.FileStream = New IO.FileStream(file.FullName, IO.FileMode.Open, IO.FileAccess.Read)
                     ' The whole file is read into memory before the size limit is checked. A file
                     ' of 2 GB or more overflows CInt and fails here with an OverflowException.
                     Dim bytes As Byte() = New Byte(CInt(fs.Length) - 1) {}
@@ -208,6 +208,7 @@ Namespace eBook.BusinessLayer
                     End If
                     fs.Close()
                     Throw New Exception(p.a(1665529398))
+                    End Using
                 Else
                     Throw New Exception(p.a(1665529563))
                 End If
