@@ -102,7 +102,7 @@ Public Class CLS_RH_CERTIFICACIONES
                 .Coord_Y = 65
                 .Description = "Nombre del operador"
                 .FieldName = "CP_Nombre_Del_Operador"
-                .FieldType = "Numérica"
+                .FieldType = "Alfanumérica"
                 .isMandatory = False
                 .Length = 50
                 .Letter = String.Empty
@@ -151,7 +151,7 @@ Public Class CLS_RH_CERTIFICACIONES
             With field7
                 .Coord_X = 5
                 .Coord_Y = 125
-                .Description = "CP_Nombre_Del_Curso"
+                .Description = "Nombre del curso"
                 .FieldName = "CP_Nombre_Del_Curso"
                 .FieldType = "Alfanumérica"
                 .isMandatory = False
@@ -202,7 +202,7 @@ Public Class CLS_RH_CERTIFICACIONES
             With field10
                 .Coord_X = 5
                 .Coord_Y = 185
-                .Description = "CP_Nombre_Del_Producto"
+                .Description = "Nombre del producto"
                 .FieldName = "CP_Nombre_Del_Producto"
                 .FieldType = "Alfanumérica"
                 .isMandatory = False
