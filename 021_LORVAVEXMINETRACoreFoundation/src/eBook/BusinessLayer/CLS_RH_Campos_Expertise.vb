@@ -18,7 +18,7 @@ Public Class CLS_RH_Campos_Expertise
         Return "RH_Expertise_Sist"
     End Function
 
-    Public ReadOnly Property BookName() As String
+    Public Overrides ReadOnly Property BookName() As String
         Get
             Return "RH_Expertise_Sist"
         End Get
