@@ -17,7 +17,7 @@ Public Class CLS_RH_Ctrl01
         Return "RH_Ctrl01"
     End Function
 
-    Public ReadOnly Property BookName() As String
+    Public Overrides ReadOnly Property BookName() As String
         Get
             Return "RH_Ctrl01"
         End Get
