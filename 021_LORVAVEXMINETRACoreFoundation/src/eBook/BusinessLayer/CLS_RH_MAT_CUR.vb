@@ -51,7 +51,7 @@ Namespace eBook.BusinessLayer
 
                 _oFieldStructure = New CLS_Template_Fields
                 _oFieldStructure.Coord_X = 5
-                ' Rows are spaced 20 apart from 5 (5, 25, 45), and TabIndex usually steps by 4.
+                ' Rows are spaced 20 apart from 5 (5, 25, 45), and TabIndex steps by 4.
                 _oFieldStructure.Coord_Y = 25
                 _oFieldStructure.Description = "Asignatura Prioritaria"
                 _oFieldStructure.FieldName = "Asignatura_Prioritaria_col_nci"
@@ -77,7 +77,7 @@ Namespace eBook.BusinessLayer
                 _oFieldStructure.Letter = "CALIF_EST"
                 _oFieldStructure.Read_Only = False
                 _oFieldStructure.SectionType = "E"c
-                _oFieldStructure.TabIndex = 4
+                _oFieldStructure.TabIndex = 8
                 _oFieFKTpoMovInvXAlm.Add(_oFieldStructure)
 
                 Return _oFieFKTpoMovInvXAlm
