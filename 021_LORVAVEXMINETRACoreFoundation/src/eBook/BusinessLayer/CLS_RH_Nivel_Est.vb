@@ -74,7 +74,7 @@ Namespace eBook.BusinessLayer
 
                 _oFieldStructure = New CLS_Template_Fields
                 _oFieldStructure.Coord_X = 5
-                _oFieldStructure.Coord_Y = 45
+                _oFieldStructure.Coord_Y = 65
                 _oFieldStructure.Description = "Tipo"
                 _oFieldStructure.FieldName = "Tipo"
                 _oFieldStructure.FieldType = TypeCode.String
