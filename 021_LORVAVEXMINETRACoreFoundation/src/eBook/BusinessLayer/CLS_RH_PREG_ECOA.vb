@@ -91,7 +91,7 @@ Namespace eBook.BusinessLayer
 
                 _oFieldStructure = New CLS_Template_Fields
                 _oFieldStructure.Coord_X = 5
-                _oFieldStructure.Coord_Y = 65
+                _oFieldStructure.Coord_Y = 85
                 _oFieldStructure.Description = "Texto_libre"
                 _oFieldStructure.FieldName = "Texto_libre"
                 _oFieldStructure.FieldType = TypeCode.Boolean
