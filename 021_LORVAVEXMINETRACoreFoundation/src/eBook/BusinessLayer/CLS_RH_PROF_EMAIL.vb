@@ -60,7 +60,7 @@ Namespace eBook.BusinessLayer
 
                 _oFieldStructure = New CLS_Template_Fields
                 _oFieldStructure.Coord_X = 5
-                _oFieldStructure.Coord_Y = 25
+                _oFieldStructure.Coord_Y = 45
                 _oFieldStructure.Description = "E_mail"
                 _oFieldStructure.FieldName = "E_mail"
                 _oFieldStructure.FieldType = TypeCode.String
