@@ -347,7 +347,7 @@ Namespace eBook.BusinessLayer
         ''' </remarks>
         Public Function GetReportTableFromSQLStatement(ByVal SQLStatement As String) As DataTable
             Try
-                Dim dtResult = SqlHelper.ExecuteDatatable(String.Format("USE [{1}];DECLARE @CveUsu {1}CHAR(4); SET @CveUsu = '{0}';", [GLOBAL].gUsuario.Iniciales, "Procnasa") & SQLStatement, Me.ConnectionString)
+                Dim dtResult = SqlHelper.ExecuteDatatable(String.Format("USE [{1}];DECLARE @CveUsu CHAR(4); SET @CveUsu = '{0}';", [GLOBAL].gUsuario.Iniciales, "Procnasa") & SQLStatement, Me.ConnectionString)
                 Return dtResult
             Catch ex As Exception
                 Return Nothing
@@ -449,7 +449,7 @@ Namespace eBook.BusinessLayer
                 Dim dsDatos As New DataSet("DataSetReporting")
                 dsDatos.Tables.Add(dt)
 
-                Dim s As String = Application.StartupPath + "\XML" + Filename + ".xml"
+                Dim s As String = Application.StartupPath + "\XML\" + Filename + ".xml"
                 If Not System.IO.Directory.Exists(Application.StartupPath + "\XML") Then System.IO.Directory.CreateDirectory(Application.StartupPath + "\XML")
                 dsDatos.WriteXml(s)
 
@@ -597,6 +597,7 @@ Namespace eBook.BusinessLayer
                     MessageBox.Show("Ruta inválida del archivo.")
                 End If
             Catch ex As Exception
+                If CRW IsNot Nothing Then CRW.Close() : CRW.Dispose()
                 MessageBox.Show(String.Format("Error al cargar el reporte.{1}Trace:{0}{1}Trace:{2}", ex.Message, vbNewLine, ex.StackTrace))
             End Try
 
@@ -700,6 +701,7 @@ Namespace eBook.BusinessLayer
                 End If
 
             Catch ex As Exception
+                If CRW IsNot Nothing Then CRW.Close() : CRW.Dispose()
                 MessageBox.Show(String.Format("Error al cargar el reporte.{1}Trace:{0}{1}Trace:{2}", ex.Message, vbNewLine, ex.StackTrace))
             End Try
 
