@@ -97,6 +97,7 @@ Namespace eBook.BusinessLayer
                 End If
             Catch ex As Exception
                 Console.WriteLine("Error al obtener variable" + ex.TargetSite.Name + " " + ex.Message)
+                found = False
                 varValue = String.Empty
             End Try
 
@@ -121,6 +122,7 @@ Namespace eBook.BusinessLayer
                     v.Session_Id = CInt(sessvar_id)
                     v.Insert()
                 End If
+                result = True
                 v = Nothing
             Catch ex As Exception
                 Console.WriteLine("Error al poner variable " + ex.TargetSite.Name + " " + ex.Message)
