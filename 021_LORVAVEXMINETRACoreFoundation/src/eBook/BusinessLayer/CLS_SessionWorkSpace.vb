@@ -93,10 +93,12 @@ Namespace eBook.BusinessLayer
                     .SqlStatement = SqlStatement
                     .User_Ini = UserInitials
                     .WsReport_Id = ReportId
-                    ' Id 0 means a new record, so it is inserted. Any other Id updates the
-                    ' existing record. The data layer's result is returned.
+                    ' Id 0 means a new record, so it is inserted and takes the new Id that the
+                    ' insert returns. Any other Id updates the existing record. The data layer's
+                    ' result is returned.
                     If Id = 0 Then
                         nok = .Insert()
+                        Id = nok
                     Else
                         nok = .Update()
                     End If
