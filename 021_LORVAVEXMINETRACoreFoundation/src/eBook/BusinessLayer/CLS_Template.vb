@@ -134,6 +134,7 @@ Namespace eBook.BusinessLayer
         Private Sub Load(ByVal Template As DataLayer.CLS_Template)
             Try
                 If Template IsNot Nothing Then
+                    Me.fx = Template
                     With Template
                         Me.BookId = .Cve_Bloq
                         Me.CommonTemplate = .Common_Template
@@ -156,6 +157,15 @@ Namespace eBook.BusinessLayer
                 Throw New Exception(String.Format("No se pudo cargar La configuración de Plantillas. Error: [{0}]", ex.Message))
             End Try
         End Sub
+
+        Private Shared Function CompareVersions(ByVal a As String, ByVal b As String) As Integer
+            Dim verA As System.Version = Nothing
+            Dim verB As System.Version = Nothing
+            If System.Version.TryParse(a, verA) AndAlso System.Version.TryParse(b, verB) Then Return verA.CompareTo(verB)
+            Dim numA As Integer, numB As Integer
+            If Integer.TryParse(a, numA) AndAlso Integer.TryParse(b, numB) Then Return numA.CompareTo(numB)
+            Return String.Compare(a, b, True)
+        End Function
 
 #End Region
 
@@ -417,9 +427,9 @@ Namespace eBook.BusinessLayer
                     bCreated = True
                 End If
                 Dim reg As Integer = 0
-                ' Versions are compared as case-insensitive text, not as numbers. For example,
-                ' "1.10" sorts below "1.9", so it does not trigger a save.
-                If bCreated OrElse String.IsNullOrEmpty(Me.Version) OrElse String.Compare(Me.Version, important.Version, True) > 0 Then
+                ' Versions are compared component by component as numbers when both parse, and
+                ' otherwise as case-insensitive text.
+                If bCreated OrElse String.IsNullOrEmpty(Me.Version) OrElse CompareVersions(Me.Version, important.Version) > 0 Then
                     reg = Me.Save(PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 End If
                 If bCreated Then
@@ -446,7 +456,7 @@ Namespace eBook.BusinessLayer
                     bCreated = True
                 End If
                 Dim reg As Integer = 0
-                If bCreated OrElse String.IsNullOrEmpty(Me.Version) OrElse String.Compare(Me.Version, important.Version, True) > 0 Then
+                If bCreated OrElse String.IsNullOrEmpty(Me.Version) OrElse CompareVersions(Me.Version, important.Version) > 0 Then
                     reg = Me.Save(PROCNASA.GLOBAL.CONFIG.SystemConnectionString, byCheckaModule)
                 End If
                 If bCreated Then
