@@ -464,7 +464,7 @@ Namespace eBook.BusinessLayer
                                     str = Me.Validation.Trim.ToCharArray(1, Me.Validation.Trim.Length - 1)
                                 End If
 
-                                If Double.Parse(Data.Trim) <= Double.Parse(str) Then
+                                If Double.Parse(Data.Trim) > Double.Parse(str) Then
                                     Return (("El monto de ser menor o igual a: " & str))
                                 End If
 
@@ -476,7 +476,7 @@ Namespace eBook.BusinessLayer
                                     str = Me.Validation.Trim.ToCharArray(1, Me.Validation.Trim.Length - 1)
                                 End If
 
-                                If Double.Parse(Data.Trim) >= Double.Parse(str) Then
+                                If Double.Parse(Data.Trim) < Double.Parse(str) Then
                                     Return (("El monto debe ser mayoy o igual a: " & str))
                                 End If
 
@@ -548,7 +548,7 @@ Namespace eBook.BusinessLayer
             Dim dt As DataTable
 
             Try
-                Dim fields() As String = {"Dato_Id"}
+                Dim fields() As String = {"Dato_Id", "Doc_Id"}
 
                 If Not String.IsNullOrEmpty(TableName) Then
                     If ActualNumDoc IsNot Nothing AndAlso ActualNumDoc.Trim <> String.Empty AndAlso IsNumeric(ActualNumDoc) Then
@@ -794,6 +794,7 @@ Namespace eBook.BusinessLayer
                             .SoloLectura = IIf(Me.Read_Only, Constante_ValorSi, Constante_ValorNo)
                             .Tab_Bng = Me.BindingTable
                             .Tipo_Sec = Me.SectionType
+                            .Unico = IIf(Me.Unique, Constante_FlagSi, Constante_FlagNo)
                             .Totalizable = Me.isTotalizable
                             .Valida = Me.Validation
                             .ValidacionEsp = Me.SpecialValidation
@@ -826,7 +827,7 @@ Namespace eBook.BusinessLayer
                     Throw New Exception("Es necesario especificar el tipo de dato a almacenar en el campo")
                 End If
 
-                If Me.SectionType = String.Empty Then
+                If Me.SectionType = Nothing Then
                     Throw New Exception("El documento del que se agregara el campo no esta definido")
                 End If
                 If Me.TemplateId <= 0 Then
@@ -894,13 +895,13 @@ Namespace eBook.BusinessLayer
                         DateField.CmpBase = i.ToString()(0)
                         KeyField.BaseField = ActualFieldValues.BaseField
                         i = ActualFieldValues.BaseField
-                        NumberField.FuncionAutomatica = i.ToString()(0)
+                        NumberField.CmpBase = i.ToString()(0)
                     End If
 
                     If ActualFieldValues.BindingField.Trim.ToUpper <> CurrentFieldValues.BindingField.Trim.ToUpper Then
                         DateField.Cmp_Binding = ActualFieldValues.BindingField
                         KeyField.BindingField = ActualFieldValues.BindingField
-                        NumberField.FuncionAutomatica = ActualFieldValues.BindingField
+                        NumberField.Cmp_Binding = ActualFieldValues.BindingField
                     End If
 
                     If ActualFieldValues.BindingTable <> CurrentFieldValues.BindingTable Then
@@ -913,7 +914,7 @@ Namespace eBook.BusinessLayer
                         DateField.Rel_Def = IIf(ActualFieldValues.Definitive, Constante_FlagSi, Constante_FlagNo)
                         KeyField.Definitive = ActualFieldValues.Definitive
 
-                        NumberField.Tab_Bng = IIf(ActualFieldValues.Definitive, Constante_FlagSi, Constante_FlagNo)
+                        NumberField.Rel_Def = IIf(ActualFieldValues.Definitive, Constante_FlagSi, Constante_FlagNo)
                     End If
 
                     If ActualFieldValues.Description.Trim.ToUpper <> CurrentFieldValues.Description.Trim.ToUpper Then
