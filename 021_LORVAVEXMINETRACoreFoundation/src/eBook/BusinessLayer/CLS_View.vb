@@ -101,9 +101,10 @@ Namespace eBook.BusinessLayer
                     Return ArrView
                 End If
             Catch ex As Exception
-                ' The error is only written to the console and Nothing is returned, so callers see
-                ' the same value as for a Nothing view.
+                ' The error is written to the console and rethrown, so callers do not see the same
+                ' value as for a Nothing view.
                 Console.WriteLine("Metodo 'SimpleHelp_FindBy': " & ex.TargetSite.Name & ", Error: " & ex.Message)
+                Throw
             End Try
             Return Nothing
         End Function
