@@ -49,7 +49,13 @@ Public Class CLS_EndUserEmployeeBAL
 	End Function
 
 	Public Function GetContactInfoByNumEmpleado(ByVal NumEmpleado As String) As CLS_EmployeeUserInfo
-		Return _eEmployeeUserDAL.GetContactInfo(NumEmpleado)
+		Dim _Usr As New CLS_EmployeeUserInfo
+		_Usr.NumEmpleado = NumEmpleado
+		Dim employees As List(Of CLS_EmployeeUserInfo) = _eEmployeeUserDAL.FindBy(_Usr)
+		If employees IsNot Nothing AndAlso employees.Count > 0 Then
+			Return employees(0)
+		End If
+		Return Nothing
 	End Function
 
 	Public Function GetContactsList() As List(Of CLS_EmployeeUserInfo)
