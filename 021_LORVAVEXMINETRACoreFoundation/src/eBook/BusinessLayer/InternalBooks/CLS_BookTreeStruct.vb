@@ -116,7 +116,9 @@ Public Class CLS_BookTreeStructCfg
                                 ' TreeCfgId must be set before each field is saved; the field
                                 ' check rejects a TreeCfgId of 0 or less.
                                 oField.TreeCfgId = .Id
-                                CLS_BookTreeStructField.Save(oField)
+                                ' The previous rows were cleared above, so every field is inserted again.
+                                oField.Id = 0
+                                oField.Id = CLS_BookTreeStructField.Save(oField)
                             Next
                         End If
 
