@@ -500,7 +500,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .Letter = String.Empty
                     .Read_Only = False
                     .SectionType = "E"c
-                    .TabIndex = 36
+                    .TabIndex = 46
                     .Width = 300
                 End With
 
