@@ -165,9 +165,9 @@ Namespace eBook.BusinessLayer.InternalBooks
 				' Whitespace around the stored content is trimmed before it is written, so the
 				' file starts with the root or declaration.
 				strXMLContent = oInfo.XMLContent.Trim
-				' Any "&" not directly followed by "amp" becomes "&amp;", so "A & B" is written as
-				' "A &amp; B" while an existing "&amp;" is kept as is.
-				strXMLContent = System.Text.RegularExpressions.Regex.Replace(strXMLContent, "&(?!amp)", "&amp;")
+				' Any "&" that does not start an entity or character reference becomes "&amp;", so
+				' "A & B" is written as "A &amp; B" while an existing "&amp;" or "&lt;" is kept as is.
+				strXMLContent = System.Text.RegularExpressions.Regex.Replace(strXMLContent, "&(?!(?:[A-Za-z][A-Za-z0-9]*|#[0-9]+|#x[0-9A-Fa-f]+);)", "&amp;")
 				With New System.IO.StreamWriter(rslt)
 					.Write(strXMLContent)
 					.Close()
