@@ -145,11 +145,11 @@ Namespace eBook.BusinessLayer.InternalBooks
                         ' trigger is used.
                         .TriggerScript = If(existeTriggerBook, bdd.getTriggerData(If(trigger = 0, "trg_SerialDeIniciales_BIU", "trg_SerialDeIniciales_D")), If(trigger = 0, NET_PublicCashWdg_iPCW_My_Data_SQLScript.TriggerSerialInicialesBIU(), NET_PublicCashWdg_iPCW_My_Data_SQLScript.TriggerSerialInicialesD()))
                         .BookNameTrigger = m_BookName
-                        ' Only trigger 0 sets the inserted flag and only trigger 1 sets the
-                        ' updated flag. Any other value sets neither.
+                        ' Trigger 0 sets the inserted and updated flags. Any other value sets
+                        ' only the deleted flag.
                         .IsTriggerInserted = If(trigger = 0, 1, 0)
-                        .IsTriggerUpdated = If(trigger = 1, 1, 0)
-                        .IsTriggerDeleted = 0
+                        .IsTriggerUpdated = If(trigger = 0, 1, 0)
+                        .IsTriggerDeleted = If(trigger = 0, 0, 1)
                     End With
 
                     Dim TriggerId As Integer = triggerBal.Save(triggerInfo)
@@ -221,7 +221,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             field_row.Coord_Y = 5
             field_row.Description = "Id del Documento"
             field_row.FieldName = "DocId"
-            field_row.FieldType = SqlDbType.DateTime.ToString
+            field_row.FieldType = SqlDbType.Int.ToString
             field_row.isMandatory = True
             field_row.Letter = String.Empty
             field_row.Length = 50
@@ -236,7 +236,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             field_row.Coord_Y = 25
             field_row.Description = "Fecha de la firma."
             field_row.FieldName = "FechaFirmado"
-            field_row.FieldType = SqlDbType.Int.ToString
+            field_row.FieldType = SqlDbType.DateTime.ToString
             field_row.isMandatory = True
             field_row.Letter = String.Empty
             field_row.Length = 50
