@@ -121,7 +121,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .Description = "Nombre de la pestaña"
                     .Documentation = "Nombre de la pestaña"
                     .FieldName = "PageName"
-                    .FieldType = m_FDInteger
+                    .FieldType = m_FDString
                     .isMandatory = True
                     .Length = 50
                     .Letter = "A"
@@ -141,7 +141,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .Description = "Integrador al que pertenece"
                     .Documentation = "Integrador al que pertenece"
                     .FieldName = "IntegradorId"
-                    .FieldType = m_FDString
+                    .FieldType = m_FDInteger
                     .isMandatory = True
                     .Length = 50
                     .Letter = ""
