@@ -215,7 +215,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .Coord_Y = 105
                     .Description = "Decodificacion Descripcion"
                     .FieldName = "MsDecode"
-                    .FieldType = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_Constantes.FieldTypeDate
+                    .FieldType = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_Constantes.FieldTypeString
                     .isMandatory = True
                     .Length = 50
                     .Letter = "bCatTxt"
@@ -232,13 +232,13 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .Coord_Y = 125
                     .Description = "Codigo Moneda"
                     .FieldName = "MsCodigoMoneda"
-                    .FieldType = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_Constantes.FieldTypeDate
+                    .FieldType = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_Constantes.FieldTypeString
                     .isMandatory = True
                     .Length = 50
                     .Letter = "bCatTxt"
                     .Read_Only = True
                     .SectionType = "E"
-                    .TabIndex = 24
+                    .TabIndex = 28
                     lTemplate.Add(lCodigoMoneda)
                 End With
 
