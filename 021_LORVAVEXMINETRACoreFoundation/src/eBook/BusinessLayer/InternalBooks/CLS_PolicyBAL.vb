@@ -177,21 +177,21 @@ Namespace eBook.BusinessLayer.InternalBooks
                 ' The lookup key is the year-month series. Each series keeps its own counter.
                 _mat = ClsMatBal.GetMatriculas(_SerieAplicar)
                 ' When no record exists under the series, the second lookup, any new record
-                ' starting at NextFol 1, and the read-and-advance all use the text in sql as their
-                ' key. The returned number still begins with _SerieAplicar.
+                ' starting at NextFol 1, and the read-and-advance all use _SerieAplicar as their
+                ' key. The returned number begins with _SerieAplicar.
                 If _mat Is Nothing Then
-                    _mat = ClsMatBal.GetMatriculas(sql)
+                    _mat = ClsMatBal.GetMatriculas(_SerieAplicar)
                     If _mat Is Nothing Then
                         _mat = New CLS_MatriculaInfo()
-                        _mat.Serie = sql
-                        _mat.Descripcion = "TRAN01 " + Mid(sql, 1, 1) + "0" + Mid(sql, 2, 10)
+                        _mat.Serie = _SerieAplicar
+                        _mat.Descripcion = "TRAN01 " + Mid(_SerieAplicar, 1, 1) + "0" + Mid(_SerieAplicar, 2, 10)
                         _mat.NextFol = 1
                         ClsMatBal.Insert(_mat)
                     End If
                     ' The number is read before UpdateFol advances the counter, so the value
                     ' returned is the one stored before this call.
-                    NextFol = ClsMatBal.GetFolio(sql)
-                    ClsMatBal.UpdateFol(sql)
+                    NextFol = ClsMatBal.GetFolio(_SerieAplicar)
+                    ClsMatBal.UpdateFol(_SerieAplicar)
                 Else
                     NextFol = ClsMatBal.GetFolio(_SerieAplicar)
                     ClsMatBal.UpdateFol(_SerieAplicar)
@@ -407,7 +407,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .Letter = "M"
                     .Read_Only = True
                     .SectionType = "E"c
-                    .TabIndex = 20
+                    .TabIndex = 24
                     _Field_Collection.Add(_StructField)
                 End With
                 Return _Field_Collection
