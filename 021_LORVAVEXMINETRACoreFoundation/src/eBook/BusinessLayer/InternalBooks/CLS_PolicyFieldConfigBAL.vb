@@ -86,8 +86,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     ' Add runs before Field is reassigned, so the collection order always matches
                     ' the order of the assignment groups.
                     Campos.Add(Field)
+                End With
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
 
                     .Coord_X = 5
@@ -102,8 +104,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 4
                     Campos.Add(Field)
+                End With
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 45
@@ -117,8 +121,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 8
                     Campos.Add(Field)
+                End With
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 65
@@ -132,8 +138,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 12
                     Campos.Add(Field)
+                End With
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 85
@@ -149,9 +157,11 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 16
                     Campos.Add(Field)
+                End With
 
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 105
@@ -165,9 +175,11 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 20
                     Campos.Add(Field)
+                End With
 
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 125
@@ -181,8 +193,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 24
                     Campos.Add(Field)
+                End With
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 145
@@ -196,9 +210,11 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 28
                     Campos.Add(Field)
+                End With
 
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 165
@@ -212,8 +228,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .SectionType = "E"
                     .TabIndex = 32
                     Campos.Add(Field)
+                End With
 
-                    Field = New CLS_Template_Fields
+                Field = New CLS_Template_Fields
+                With Field
 
                     .Coord_X = 5
                     .Coord_Y = 185
