@@ -81,9 +81,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .TabIndex = 0
                     Campos.Add(Field)
 
-                    Field = New CLS_Template_Fields
+                End With
 
-
+                Field = New CLS_Template_Fields
+                With Field
                     .Coord_X = 5
                     .Coord_Y = 25
                     .Description = "Nombre Corto"
@@ -97,8 +98,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .TabIndex = 4
                     Campos.Add(Field)
 
-                    Field = New CLS_Template_Fields
+                End With
 
+                Field = New CLS_Template_Fields
+                With Field
                     .Coord_X = 5
                     .Coord_Y = 45
                     .Description = "Position Group"
@@ -114,8 +117,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                     .TabIndex = 8
                     Campos.Add(Field)
 
-                    Field = New CLS_Template_Fields
+                End With
 
+                Field = New CLS_Template_Fields
+                With Field
                     .Coord_X = 5
                     .Coord_Y = 65
                     .Description = "Cargo"
