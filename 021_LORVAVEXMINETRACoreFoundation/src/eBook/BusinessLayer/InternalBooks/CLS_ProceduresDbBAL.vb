@@ -167,9 +167,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                 .SectionType = "E"
                 .TabIndex = 0
                 campos.Add(Field)
+            End With
 
-                Field = New CLS_Template_Fields
-
+            Field = New CLS_Template_Fields
+            With Field
                 .BaseField = 2
                 .Coord_X = 5
                 .Coord_Y = 25
@@ -183,9 +184,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                 .SectionType = "E"
                 .TabIndex = 5
                 campos.Add(Field)
+            End With
 
-                Field = New CLS_Template_Fields
-
+            Field = New CLS_Template_Fields
+            With Field
                 .BaseField = 3
                 .Coord_X = 5
                 .Coord_Y = 45
@@ -199,9 +201,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                 .SectionType = "E"
                 .TabIndex = 15
                 campos.Add(Field)
+            End With
 
-                Field = New CLS_Template_Fields
-
+            Field = New CLS_Template_Fields
+            With Field
                 .BaseField = 3
                 .Coord_X = 5
                 .Coord_Y = 65
@@ -250,7 +253,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                         ' Nothing is passed for the parameters, so the procedure runs with no
                         ' supplied arguments.
                         SqlHelper.ExecuteStoredProcedure(ProcedureInfo.Name, Nothing, ConnectionString)
-                        Throw New Exception("Actualizando el Procedimiento no cree uno con el mismo nombre.")
+                        Return True
                     Else
                         Throw New Exception("No existe un Procedimiento Almacenado con el nombre " & ProcedureInfo.Name & " , si desea crear uno nuevo , utilice el argumento Crear.")
                     End If
