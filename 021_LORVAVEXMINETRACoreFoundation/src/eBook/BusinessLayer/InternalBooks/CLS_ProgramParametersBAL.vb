@@ -150,7 +150,7 @@ Public Class CLS_ProgramParametersBAL
             .Coord_Y = 25
             .Description = "Parameter Name"
             .FieldName = "Name"
-            .FieldType = "Integer"
+            .FieldType = "Character"
             .isMandatory = False
             .Letter = String.Empty
             .Length = 50
