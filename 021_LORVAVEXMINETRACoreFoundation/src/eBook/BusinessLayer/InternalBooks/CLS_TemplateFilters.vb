@@ -151,8 +151,8 @@ Public Class CLS_TemplateFilters
             Filter.ModifiedQuery = Me.ModifiedQuery
             Filter.TemplateId = Me.TemplateId
             If Me.FilterCollection IsNot Nothing Then
+                Filter.FilterCollection = New List(Of LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_TemplateFilters_Detail)
                 If Me.FilterCollection.Count > 0 Then
-                    Filter.FilterCollection = New List(Of LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_TemplateFilters_Detail)
                     For Each q As CLS_TemplateFilters_Detail In Me.FilterCollection
                         If q Is Nothing Then Continue For
                         Dim nQ As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_TemplateFilters_Detail
@@ -252,12 +252,12 @@ Public Class CLS_TemplateFilters
                         End Select
                         Select Case fld.FieldBookType.Trim.ToUpper
                             Case "CHAR", "MEMO"
-                                Me.FilterSelection = Replace(Me.FilterSelection, fld.VariableName, IIf(fld.Operator = "STARTWITH", String.Format("LeftStr({2},{1}, Length('{0}'))='{0}'", evValue.ToString), String.Format("{2}{1}'{0}'", evValue.ToString)))
+                                Me.FilterSelection = Replace(Me.FilterSelection, fld.VariableName, IIf(fld.Operator = "STARTWITH", String.Format("LeftStr({2},{1}, Length('{0}'))='{0}'", evValue.ToString, fld.Operator, fld.FieldName), String.Format("{2}{1}'{0}'", evValue.ToString, fld.Operator, fld.FieldName)))
                                 fld.DefValue = evValue
                                 fld.Ask = False
                             Case "DATE"
                                 If IsDate(evValue) Then
-                                    Me.FilterSelection = Replace(Me.FilterSelection, fld.VariableName, String.Format("{2}{1}'{0}'", Format(evValue, "dd/MM/yyyy")))
+                                    Me.FilterSelection = Replace(Me.FilterSelection, fld.VariableName, String.Format("{2}{1}'{0}'", Format(evValue, "dd/MM/yyyy"), fld.Operator, fld.FieldName))
                                     fld.DefValue = evValue
                                     fld.Ask = False
                                 End If
@@ -301,7 +301,7 @@ Public Class CLS_TemplateFilters
                     If fld.FieldName.Trim <> String.Empty AndAlso fld.FieldBookType.Trim <> String.Empty AndAlso fld.Operator.Trim <> String.Empty AndAlso fld.DefValue.Trim <> String.Empty Then
                         If fld.FieldBookType.Trim.ToUpper = "CHAR" OrElse fld.FieldBookType.Trim.ToUpper = "MEMO" Then
                             If fld.Operator = "STARTWITH" Then
-                                FiltroTemp = IIf(UseBrackets, "[", String.Empty) & fld.FieldName & IIf(UseBrackets, "]", String.Empty) & " LIKE '" & IIf(Not fld.Ask, EscapeLiteral(fld.DefValue), fld.VariableName.Trim) & "'"
+                                FiltroTemp = IIf(UseBrackets, "[", String.Empty) & fld.FieldName & IIf(UseBrackets, "]", String.Empty) & " LIKE '" & IIf(Not fld.Ask, EscapeLiteral(fld.DefValue), fld.VariableName.Trim) & "%'"
                             Else
                                 FiltroTemp = IIf(UseBrackets, "[", String.Empty) & fld.FieldName & IIf(UseBrackets, "]", " ") & fld.Operator & "'" & IIf(Not fld.Ask, EscapeLiteral(fld.DefValue), fld.VariableName.Trim) & "' "
                             End If
