@@ -54,23 +54,27 @@ Public Class CLS_DashboardReal
                             Dim f As DashboardForm
 
                             f = New DashboardForm()
-                            f.Text = dInfo.Name.Trim.ToUpper()
-                            f.DashboardInfo = dInfo
+                            Try
+                                f.Text = dInfo.Name.Trim.ToUpper()
+                                f.DashboardInfo = dInfo
 
-                            Dim status As Boolean = True
-                            f.Answers = CLS_Report.LoadReportAnswers(MdiParent, Questionaries, DashboardAnswers, status)
-                            ' Logging and showing happen only when status is still True after
-                            ' loading the answers.
-                            If status Then
-                                ' The audit entry is written before the dialog opens, so it is
-                                ' logged even if showing fails.
-                                z.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.dashboards, String.Format(StringTable.a(-680726225), f.DashboardInfo.Name))
-                                f.ShowDialog()
-                                ' A form shown with ShowDialog is not disposed on close, so it is
-                                ' disposed here.
-                                f.Dispose()
-                                f = Nothing
-                            End If
+                                Dim status As Boolean = True
+                                f.Answers = CLS_Report.LoadReportAnswers(MdiParent, Questionaries, DashboardAnswers, status)
+                                ' Logging and showing happen only when status is still True after
+                                ' loading the answers.
+                                If status Then
+                                    ' The audit entry is written before the dialog opens, so it is
+                                    ' logged even if showing fails.
+                                    z.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.dashboards, String.Format(StringTable.a(-680726225), f.DashboardInfo.Name))
+                                    f.ShowDialog()
+                                    ' A form shown with ShowDialog is not disposed on close, so it is
+                                    ' disposed here.
+                                    f.Dispose()
+                                    f = Nothing
+                                End If
+                            Finally
+                                If f IsNot Nothing Then f.Dispose()
+                            End Try
                         End If
                     Else
                         MessageBox.Show(StringTable.a(-680726284) + DashboardId.ToString() + StringTable.a(-680569095), StringTable.a(-680620972), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
