@@ -50,7 +50,7 @@ Public Class CLS_Process
                                 varp = pk.Trim.Split(New Char() {"="c})
                                 If Not varp Is Nothing AndAlso varp.Count > 0 Then
                                     For Each key As String In varp
-                                        If Not String.IsNullOrEmpty(key) AndAlso ParameterValues.ContainsKey(key) Then
+                                        If Not String.IsNullOrEmpty(key) AndAlso Not ParameterValues Is Nothing AndAlso ParameterValues.ContainsKey(key) Then
                                             lsAux = lsAux.Replace(key, ParameterValues.Item(key).ToString.Trim)
                                             key.Replace(key, ParameterValues.Item(key).ToString.Trim)
                                         End If
@@ -90,7 +90,7 @@ Public Class CLS_Process
                                 varp = pk.Trim.Split(New Char() {"="c})
                                 If Not varp Is Nothing AndAlso varp.Count > 0 Then
                                     For Each key As String In varp
-                                        If Not String.IsNullOrEmpty(key) AndAlso ParameterValues.ContainsKey(key) Then
+                                        If Not String.IsNullOrEmpty(key) AndAlso Not ParameterValues Is Nothing AndAlso ParameterValues.ContainsKey(key) Then
                                             lsText = lsText.Replace(key, ParameterValues.Item(key).ToString.Trim)
                                             key.Replace(key, ParameterValues.Item(key).ToString.Trim)
                                         End If
@@ -119,7 +119,7 @@ Public Class CLS_Process
                                 varp = pk.Trim.Split(New Char() {"="c})
                                 If Not varp Is Nothing AndAlso varp.Count > 0 Then
                                     For Each key As String In varp
-                                        If Not String.IsNullOrEmpty(key) AndAlso ParameterValues.ContainsKey(key) Then
+                                        If Not String.IsNullOrEmpty(key) AndAlso Not ParameterValues Is Nothing AndAlso ParameterValues.ContainsKey(key) Then
                                             lsText = lsText.Replace(key, ParameterValues.Item(key).ToString.Trim)
                                             key.Replace(key, ParameterValues.Item(key).ToString.Trim)
                                         End If
@@ -178,6 +178,7 @@ Public Class CLS_Process
 
                     ' Wait for Process to Finish  
                     oProcess.WaitForExit()
+                    oProcess.Dispose()
                 Case Else
 
             End Select
@@ -201,6 +202,7 @@ Public Class CLS_Process
                     myForm.Show()
                 Else
                     myForm.ShowDialog(ParentForm)
+                    myForm.Dispose()
                 End If
                 myForm = Nothing
 
