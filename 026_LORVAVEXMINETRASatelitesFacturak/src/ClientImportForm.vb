@@ -116,8 +116,9 @@ Public NotInheritable Class ClientImportForm
                         ' Single quotes in the path are doubled so the DataTable filter expression
                         ' still parses.
                         strFilter = String.Format("[{0}]='{1}'", "FileName", strArchivo.Replace("'", "''"))
-                        m_Tabla.Select(strFilter)
-                        ProcesarArchivoExcel(strArchivo)
+                        If m_Tabla.Select(strFilter).Length = 0 Then
+                            ProcesarArchivoExcel(strArchivo)
+                        End If
                     Next
                 End If
 
@@ -157,12 +158,12 @@ Public NotInheritable Class ClientImportForm
                                 Row("Nom_Cliente") = objCli.NombreComercial
                                 ' Val reads only the leading number and gives 0 for text: "1,200"
                                 ' becomes 1 and "abc" becomes 0.
-                                Row("GridColumn3") = Val(ValorCadena(RowExel(10)))
-                                Row("Subtotal") = Val(ValorCadena(RowExel(13)))
-                                Row("GridColumn4") = Val(ValorCadena(RowExel(14)))
+                                Row("GridColumn6") = Val(ValorCadena(RowExel(10).ToString))
+                                Row("Subtotal") = Val(ValorCadena(RowExel(13).ToString))
+                                Row("GridColumn4") = Val(ValorCadena(RowExel(14).ToString))
                                 Row("FechaCompra") = ValorCadena(RowExel(0))
                                 Row("Tax_ID_Number") = ValorCadena(RowExel(18))
-                                Row("Total") = Val(ValorCadena(RowExel(20)))
+                                Row("Total") = Val(ValorCadena(RowExel(20).ToString))
                                 ' The row is added before the second lookup, so a row that fails
                                 ' that check stays in the grid.
                                 m_Tabla.Rows.Add(Row)
@@ -282,7 +283,7 @@ Public NotInheritable Class ClientImportForm
 
             For Each Renglon As DataRow In dtExcel.Rows
                 If Renglon("Facturado") = 0 Then
-                    If IsNumeric(Renglon("GridColumn6")) Then
+                    If IsNumeric(Renglon(6)) Then
                         ' Column 0 must convert to an integer, or the whole run fails here.
                         Dim Reg As Int32 = CInt(Renglon("Archivo"))
                         Dim Reng As DataRow()
