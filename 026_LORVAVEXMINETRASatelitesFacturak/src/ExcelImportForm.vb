@@ -101,9 +101,9 @@ Public NotInheritable Class ExcelImportForm
                     Pendiente = Tabla.Rows(0).Item("ImportadoDesde").ToString
                     GenerarOperaciones(Pendiente)
                     MessageBox.Show("El archivo cambio al estado [Pendiente] y no se podrá seguir operando hasta que se envie o se cancele.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    ' Unbinding the grid and disabling the button keep the same file from being
-                    ' generated twice.
-                    Grid.DataSource = Nothing
+                    ' The grid's table is emptied, still bound for the next import, and the button stays
+                    ' off until a file is imported again.
+                    dt.Clear()
                     BtnGenerarXML.Enabled = False
                 End If
             End If
@@ -143,8 +143,9 @@ Public NotInheritable Class ExcelImportForm
                     ' Doubling single quotes keeps a path with an apostrophe from breaking the
                     ' filter expression.
                     filtro = String.Format("[{0}] LIKE '%{1}%'", "ImportadoDesde", Origen.Replace("'", "''"))
-                    dt.Select(filtro)
-                    ImportData(Origen)
+                    If dt.Select(filtro).Length = 0 Then
+                        ImportData(Origen)
+                    End If
                 Next
             End If
         Catch ex As Exception
@@ -183,15 +184,15 @@ Public NotInheritable Class ExcelImportForm
                                 DtGrid = dt.NewRow
 
                                 DtGrid.Item("ImportadoDesde") = File
-                                DtGrid.Item("Rfc") = ValidaCampo(Dtr.Item(7))
+                                DtGrid.Item("Rfc") = ValidaCampo(Dtr.Item(7).ToString)
                                 DtGrid.Item("NombreReceptor") = Cliente.NombreComercial
                                 ' Val reads leading digits only: "16" gives 16, "1,200.50" gives
                                 ' 1, and empty text gives 0.
                                 DtGrid.Item("TasaIva") = Val(ValidaCampo(Dtr.Item(10)))
                                 DtGrid.Item("TotalIva") = Val(ValidaCampo(Dtr.Item(13)))
                                 DtGrid.Item("Subtotal") = Val(ValidaCampo(Dtr.Item(14)))
-                                DtGrid.Item("Folio") = ValidaCampo(Dtr.Item(0))
-                                DtGrid.Item("UUID") = ValidaCampo(Dtr.Item(18))
+                                DtGrid.Item("Folio") = If(IsDBNull(Dtr.Item(0)), DBNull.Value, ValidaCampo(Dtr.Item(0).ToString))
+                                DtGrid.Item("UUID") = ValidaCampo(Dtr.Item(18).ToString)
                                 DtGrid.Item("Total") = Val(ValidaCampo(Dtr.Item(20)))
                                 ' The row is added before the second customer check. When that
                                 ' check fails, the row stays in the table but generation stays
@@ -227,7 +228,11 @@ Public NotInheritable Class ExcelImportForm
 
         Catch ex As Exception
 
-            MessageBox.Show("Error al Importar Excel, fila " & (Val(DtGrid.Item(0).ToString) + 1) & ", Folio " & DtGrid.Item(2).ToString & ", UUID " & DtGrid.Item(3).ToString & " " & ex.Message)
+            If DtGrid Is Nothing Then
+                MessageBox.Show("Error al Importar Excel " & ex.Message)
+            Else
+                MessageBox.Show("Error al Importar Excel, fila " & (Val(DtGrid.Item(0).ToString) + 1) & ", Folio " & DtGrid.Item(2).ToString & ", UUID " & DtGrid.Item(3).ToString & " " & ex.Message)
+            End If
             ' Any import error closes the form.
             Close()
         End Try
@@ -263,6 +268,8 @@ Public NotInheritable Class ExcelImportForm
             dc = New DataColumn("UUID", GetType(System.String))
             dt.Columns.Add(dc)
             dc = New DataColumn("Total", GetType(System.Double))
+            dt.Columns.Add(dc)
+            dc = New DataColumn("TasaIva", GetType(System.Double))
             dt.Columns.Add(dc)
             Me.dt = dt
         Catch ex As Exception
