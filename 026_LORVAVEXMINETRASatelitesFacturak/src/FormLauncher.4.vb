@@ -356,6 +356,7 @@ Partial Friend Module FormLauncher
             ' "_tmp".
             lFile = String.Format("{0}_test.xml", gSystemConfig.TempDirectory)
             lDs.WriteXml(lFile)
+            lReturn = lDs
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
