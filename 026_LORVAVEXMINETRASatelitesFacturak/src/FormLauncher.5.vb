@@ -159,6 +159,8 @@ Partial Module FormLauncher
 
         Catch _ex As Exception
 
+            Throw New Exception($"Error: ShowXmlDataTable() {_ex.Message}")
+
         End Try
 
     End Sub
@@ -639,6 +641,14 @@ Partial Module FormLauncher
 
                 If _project Is Nothing Then
                     _project = _proxy.GetProject(_config.IdSINFProject)
+                End If
+
+                If _project Is Nothing Then
+
+                    MessageBox.Show($"Error: No se encontró el proyecto configurado: {_config.IdSINFProject}", "Información", MessageBoxButtons.OK,
+                                    MessageBoxIcon.Exclamation)
+                    Return
+
                 End If
 
                 ' This must be set before TimbradoPagos below so that stamping runs against the
