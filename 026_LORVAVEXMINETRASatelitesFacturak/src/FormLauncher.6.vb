@@ -76,6 +76,7 @@ Partial Module FormLauncher
 			' returns at once.
 			If frmMDIParent Is Nothing Then
 				frm.ShowDialog()
+				frm.Dispose()
 			Else
 				frm.MdiParent = frmMDIParent
 				frm.Show()
