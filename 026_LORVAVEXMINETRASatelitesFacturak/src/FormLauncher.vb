@@ -362,6 +362,7 @@ Partial Module FormLauncher
             frmClientes.Show()
         Else
             frmClientes.ShowDialog()
+            frmClientes.Dispose()
         End If
     End Sub
 #End Region
@@ -379,6 +380,7 @@ Partial Module FormLauncher
             frmClientes.Show()
         Else
             frmClientes.ShowDialog()
+            frmClientes.Dispose()
         End If
     End Sub
 #End Region
@@ -396,6 +398,7 @@ Partial Module FormLauncher
             frmDocumentRequest.Show()
         Else
             frmDocumentRequest.ShowDialog()
+            frmDocumentRequest.Dispose()
         End If
     End Sub
 #End Region
@@ -432,6 +435,7 @@ Partial Module FormLauncher
             frm.Show()
         Else
             frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 
@@ -451,6 +455,7 @@ Partial Module FormLauncher
             frm.Show()
         Else
             frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 
@@ -478,6 +483,7 @@ Partial Module FormLauncher
             frm.Show()
         Else
             frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 
@@ -491,6 +497,7 @@ Partial Module FormLauncher
             frm.Show()
         Else
             frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 #End Region
@@ -519,6 +526,7 @@ Partial Module FormLauncher
                 frm.Show()
             Else
                 frm.ShowDialog()
+                frm.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show("" & ex.Message)
@@ -539,6 +547,7 @@ Partial Module FormLauncher
                 frm.Show()
             Else
                 frm.ShowDialog()
+                frm.Dispose()
             End If
         Catch ex As Exception
             MessageBox.Show(String.Concat(My.Resources.Facturak.PRODCLI_INICIALIZA, ex.Message))
