@@ -261,7 +261,7 @@ Partial Class InterfaceForm
         '
         Me.DeclaredColumn.Caption = "TotDeclaradosC"
         Me.DeclaredColumn.DisplayFormat.FormatString = "{0:N0}"
-        Me.DeclaredColumn.DisplayFormat.FormatType = DevExpress.Utils.FormatType.DateTime
+        Me.DeclaredColumn.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Numeric
         Me.DeclaredColumn.FieldName = "TOTDECLARADOSC"
         Me.DeclaredColumn.Name = "gridColumn7"
         Me.DeclaredColumn.OptionsColumn.AllowEdit = False
