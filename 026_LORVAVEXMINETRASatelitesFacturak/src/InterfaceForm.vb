@@ -116,6 +116,9 @@ Partial Public NotInheritable Class InterfaceForm
 
     Private Sub notifyIcon1_DoubleClick(sender As Object, e As EventArgs) Handles TrayIcon.DoubleClick
         Me.Show()
+        If Me.WindowState = FormWindowState.Minimized Then
+            Me.WindowState = FormWindowState.Normal
+        End If
         TrayIcon.Visible = False
     End Sub
 End Class
