@@ -141,7 +141,7 @@ Partial Class InvoiceImportForm
         '
         'GridColumn1
         '
-        Me.GridColumn1.Caption = "Serie"
+        Me.GridColumn1.Caption = "RFC"
         Me.GridColumn1.FieldName = "RFC"
         Me.GridColumn1.Name = "GridColumn1"
         Me.GridColumn1.OptionsColumn.AllowEdit = False
