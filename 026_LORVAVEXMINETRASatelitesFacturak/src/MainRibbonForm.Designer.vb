@@ -492,7 +492,7 @@ Partial Public NotInheritable Class MainRibbonForm
             Me.OpenItem, Me.SaveItem, Me.PrintItem, Me.SearchItem, Me.ExportItem, Me.ReportItem, Me.ImportItem, Me.ConfigItem, Me.ExitItem})
         Me.MainRibbonControl.LargeImages = Me.Image32x32_Data
         Me.MainRibbonControl.Location = New System.Drawing.Point(0, 0)
-        Me.MainRibbonControl.MaxItemId = 222
+        Me.MainRibbonControl.MaxItemId = 223
         Me.MainRibbonControl.Name = "ribbon"
         Me.MainRibbonControl.Pages.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPage() {Me.RibbonPage1, Me.MenuPrincipalPage, Me.RibbonPage2, Me.AerolineasPage, Me.SyterenPage, Me.MainPage2, Me.SecondPage})
         Me.MainRibbonControl.Size = New System.Drawing.Size(1366, 143)
@@ -1392,7 +1392,7 @@ Partial Public NotInheritable Class MainRibbonForm
         Me.WBSButton.SuperTip = SuperToolTip45
         'ButtonY
         Me.ButtonY.Caption = ""
-        Me.ButtonY.Id = 109
+        Me.ButtonY.Id = 222
         Me.ButtonY.ImageOptions.LargeImageIndex = 22
         Me.ButtonY.Name = "ButtonY"
         ToolTipTitleItem91.Text = ""
