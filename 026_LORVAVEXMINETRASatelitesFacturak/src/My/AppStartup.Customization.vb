@@ -254,7 +254,7 @@ Partial Class MyApplication
 
                     Case "OPC033"
                         Dim rfc As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             rfc = Arguments(0)
                         End If
                         Call FormLauncher.ShowClientSearchByRfcDialog(Nothing, rfc)
@@ -266,7 +266,7 @@ Partial Class MyApplication
 
                     Case "OPC035"
                         Dim rfc As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             rfc = Arguments(0)
                         End If
                         Call FormLauncher.ShowClientSearchByRfc(Nothing, rfc)
@@ -279,10 +279,10 @@ Partial Class MyApplication
                     Case "OPC037"
                         Dim folio As Integer = 0
                         Dim serie As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             folio = CInt(Arguments(0))
                         End If
-                        If Arguments.Count = 2 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count = 2 Then
                             serie = Arguments(1)
                             If serie = "NULL" Then
                                 serie = String.Empty
@@ -467,7 +467,6 @@ Partial Class MyApplication
                         Else
                             Call FormLauncher.ShowFtpUpload(Nothing, False, String.Empty)
                         End If
-                        Call FormLauncher.ShowFtpUpload(Nothing, False, String.Empty)
                         End
 
                     Case "OPC075"
@@ -548,7 +547,7 @@ Partial Class MyApplication
 
                     Case "OPC093"
                         Dim parameter As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             parameter = Arguments(0)
                         End If
                         Call FormLauncher.ProcessParameterB(parameter)
@@ -556,7 +555,7 @@ Partial Class MyApplication
 
                     Case "OPC094"
                         Dim parameter As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             parameter = Arguments(0)
                         End If
                         Call FormLauncher.ProcessParameterC(parameter)
@@ -564,7 +563,7 @@ Partial Class MyApplication
 
                     Case "OPC095"
                         Dim parameter As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             parameter = Arguments(0)
                         End If
                         Call FormLauncher.ProcessParameterD(parameter)
@@ -572,7 +571,7 @@ Partial Class MyApplication
 
                     Case "OPC096"
                         Dim parameter As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             parameter = Arguments(0)
                         End If
                         Call FormLauncher.ProcessParameterE(parameter)
@@ -580,7 +579,7 @@ Partial Class MyApplication
 
                     Case "OPC097"
                         Dim parameter As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             parameter = Arguments(0)
                         End If
                         Call FormLauncher.ProcessParameterF(parameter)
@@ -588,7 +587,7 @@ Partial Class MyApplication
 
                     Case "OPC098"
                         Dim parameter As String = String.Empty
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             parameter = Arguments(0)
                         End If
                         Call FormLauncher.ProcessParameterG(parameter)
@@ -596,7 +595,7 @@ Partial Class MyApplication
 
                     Case "OPC099"
                         Dim number As Integer = 0
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             number = CInt(Arguments(0))
                         End If
                         Call FormLauncher.ProcessNumberB(number)
@@ -606,13 +605,13 @@ Partial Class MyApplication
                         Dim configKey As String = String.Empty
                         Dim firstOption As Boolean = True
                         Dim secondOption As Boolean = True
-                        If Arguments.Count > 0 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 0 Then
                             configKey = Arguments(0)
                         End If
-                        If Arguments.Count > 1 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 1 Then
                             firstOption = CDbl(Arguments(1)) = 1
                         End If
-                        If Arguments.Count > 2 Then
+                        If Arguments IsNot Nothing AndAlso Arguments.Count > 2 Then
                             secondOption = CDbl(Arguments(2)) = 1
                         End If
                         Call FormLauncher.ProcessOptions(configKey, firstOption, secondOption)
