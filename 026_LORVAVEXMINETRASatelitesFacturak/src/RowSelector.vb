@@ -8,6 +8,7 @@ Public NotInheritable Class RowSelector
         Dim row As DataRow
         Dim matches As DataRow()
         Dim result As DataTable = Nothing
+        Dim listedRows As New List(Of DataRow)
 
         Try
             If rows IsNot Nothing Then
@@ -26,6 +27,7 @@ Public NotInheritable Class RowSelector
                                     ' Rows with no catalog match get no entry in the list.
                                     If matches IsNot Nothing AndAlso matches.Length > 0 Then
                                         .clbOptions.Items.Add(String.Format(StringTable.a(-371861771), matches(0)(StringTable.a(-371861778)).ToString().Trim(), row(StringTable.a(-371862016)).ToString().Trim()))
+                                        listedRows.Add(row)
                                     End If
                                 End If
                             Next
@@ -34,7 +36,7 @@ Public NotInheritable Class RowSelector
                                 For Each index As Integer In .clbOptions.CheckedIndices
                                     ' ImportRow adds a copy of the row, and the source table is
                                     ' left unchanged.
-                                    selected.ImportRow(rows.Rows(index))
+                                    selected.ImportRow(listedRows(index))
                                 Next
                             End If
                         End With
