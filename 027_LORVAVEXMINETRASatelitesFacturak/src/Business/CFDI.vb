@@ -156,6 +156,8 @@ Namespace Business
                 webClient.DownloadFile(New Uri(url), path)
                 Descargado = True
             Catch
+            Finally
+                webClient.Dispose()
             End Try
 
             If Descargado = False Then
@@ -374,6 +376,8 @@ Namespace Business
                 webClient.DownloadFile(New Uri(url), path)
                 Descargado = True
             Catch
+            Finally
+                webClient.Dispose()
             End Try
 
             If Descargado = False Then
@@ -581,7 +585,7 @@ Namespace Business
 
         ''' <summary>
         ''' This check loads from the download, not from an embedded resource, and ignores a failed
-        ''' download the same way GetData does. Only a workbook whose first sheet has rows reaches
+        ''' download. Only a workbook whose first sheet has rows reaches
         ''' the DAL.
         ''' </summary>
         Public Function VerifyData() As Boolean
@@ -594,6 +598,8 @@ Namespace Business
             Try
                 webClient.DownloadFile(New Uri(url), path)
             Catch
+            Finally
+                webClient.Dispose()
             End Try
             Dim Info As DataSet = LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.GetExcelDataXLSX(path)
             If System.IO.File.Exists(path) Then System.IO.File.Delete(path)
@@ -606,9 +612,8 @@ Namespace Business
         End Function
 
         ''' <summary>
-        ''' This catalog has no embedded copy to fall back on. If the download fails, the error is
-        ''' dropped and the workbook is read from whatever file already sits at this path, if there
-        ''' is one.
+        ''' This catalog has no embedded copy to fall back on. If the download fails, an exception
+        ''' is raised and no workbook is read.
         ''' </summary>
         Public Function GetData() As DataTable
             Dim fileName As String = "CFDINumPedimentoAduana.xlsx"
@@ -618,7 +623,10 @@ Namespace Business
             Dim webClient As System.Net.WebClient = New System.Net.WebClient()
             Try
                 webClient.DownloadFile(New Uri(url), path)
-            Catch
+            Catch ex As Exception
+                Throw New Exception([String].Format("No se pudo descargar el catalogo {0}", fileName), ex)
+            Finally
+                webClient.Dispose()
             End Try
             Dim Info As DataSet = LORVAVEX.EVRERA.BusinessLayer.CLS_Excel.GetExcelDataXLSX(path)
             If System.IO.File.Exists(path) Then System.IO.File.Delete(path)
