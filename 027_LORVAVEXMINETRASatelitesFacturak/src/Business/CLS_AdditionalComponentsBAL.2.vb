@@ -25,7 +25,7 @@ Namespace Business
                 ' The file text is read once only to test for the namespace string; the parse
                 ' below loads the file again from the path. If no branch matches, Nothing is
                 ' returned.
-                If InStr(1, ComprobanteContent, "www.sat.gob.mx/cfd/3", CompareMethod.Binary) Or InStr(1, ComprobanteContent, "www.sat.gob.mx/cfd/3", CompareMethod.Binary) Then
+                If InStr(1, ComprobanteContent, "www.sat.gob.mx/cfd/3", CompareMethod.Binary) > 0 AndAlso InStr(1, ComprobanteContent, "Version=""3.3""", CompareMethod.Binary) = 0 AndAlso InStr(1, ComprobanteContent, "Version='3.3'", CompareMethod.Binary) = 0 Then
 
                     Try
                         If Not String.IsNullOrEmpty(XmlPath) Then
@@ -50,19 +50,23 @@ Namespace Business
                                 ' The RFC is stored in the column keyed by the friendly name of
                                 ' Rfc_Cliente. That is also the column SaveClient filters on when
                                 ' it checks for duplicate rows.
-                                oRowToComplete(DefaultBooks.Resources.Client.Rfc_Cliente.GetName) = oComp32.Receptor.Domicilio.referencia
+                                If oComp32.Receptor.Domicilio IsNot Nothing Then
+                                    oRowToComplete(DefaultBooks.Resources.Client.Rfc_Cliente.GetName) = oComp32.Receptor.Domicilio.referencia
+                                End If
                                 oRowToComplete(DefaultBooks.Resources.Client.Rfc_Cliente.GetFriendlyName) = oComp32.Receptor.rfc
                                 oRowToComplete(DefaultBooks.Resources.Client.Razon_Social.GetFriendlyName) = oComp32.Receptor.nombre
                                 oRowToComplete(DefaultBooks.Resources.Client.Nombre_Comercial.GetName) = oComp32.Receptor.nombre
-                                oRowToComplete(DefaultBooks.Resources.Client.Calle.GetName) = oComp32.Receptor.Domicilio.calle
-                                oRowToComplete(DefaultBooks.Resources.Client.No_Exterior.GetName) = oComp32.Receptor.Domicilio.noExterior
-                                oRowToComplete(DefaultBooks.Resources.Client.No_Interior.GetName) = oComp32.Receptor.Domicilio.noInterior
-                                oRowToComplete(DefaultBooks.Resources.Client.Colonia.GetName) = oComp32.Receptor.Domicilio.colonia
-                                oRowToComplete(DefaultBooks.Resources.Client.Localidad.GetName) = oComp32.Receptor.Domicilio.localidad
-                                oRowToComplete(DefaultBooks.Resources.Client.Municipio.GetName) = oComp32.Receptor.Domicilio.municipio
-                                oRowToComplete(DefaultBooks.Resources.Client.Estado.GetName) = oComp32.Receptor.Domicilio.estado
-                                oRowToComplete(DefaultBooks.Resources.Client.Pais.GetName) = oComp32.Receptor.Domicilio.pais
-                                oRowToComplete(DefaultBooks.Resources.Client.Codigo_Postal.GetName) = oComp32.Receptor.Domicilio.codigoPostal
+                                If oComp32.Receptor.Domicilio IsNot Nothing Then
+                                    oRowToComplete(DefaultBooks.Resources.Client.Calle.GetName) = oComp32.Receptor.Domicilio.calle
+                                    oRowToComplete(DefaultBooks.Resources.Client.No_Exterior.GetName) = oComp32.Receptor.Domicilio.noExterior
+                                    oRowToComplete(DefaultBooks.Resources.Client.No_Interior.GetName) = oComp32.Receptor.Domicilio.noInterior
+                                    oRowToComplete(DefaultBooks.Resources.Client.Colonia.GetName) = oComp32.Receptor.Domicilio.colonia
+                                    oRowToComplete(DefaultBooks.Resources.Client.Localidad.GetName) = oComp32.Receptor.Domicilio.localidad
+                                    oRowToComplete(DefaultBooks.Resources.Client.Municipio.GetName) = oComp32.Receptor.Domicilio.municipio
+                                    oRowToComplete(DefaultBooks.Resources.Client.Estado.GetName) = oComp32.Receptor.Domicilio.estado
+                                    oRowToComplete(DefaultBooks.Resources.Client.Pais.GetName) = oComp32.Receptor.Domicilio.pais
+                                    oRowToComplete(DefaultBooks.Resources.Client.Codigo_Postal.GetName) = oComp32.Receptor.Domicilio.codigoPostal
+                                End If
                                 oBookReturn.HeaderTable.Rows.Add(oRowToComplete)
 
                                 oResult = oBookReturn
