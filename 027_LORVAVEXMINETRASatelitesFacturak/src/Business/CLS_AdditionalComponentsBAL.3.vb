@@ -21,9 +21,9 @@ Namespace Business
                 Dim CFDXML As String = CLS_ComprobanteInfo.CFDXML
 
 
-                ' InStr returns a 1-based position, or 0 when the text is absent, so the Or of two
-                ' positions is nonzero whenever either namespace appears in the file text.
-                If InStr(1, CFDXML, cfdv3_3.Comprobante.Namespace) Or InStr(1, CFDXML, cfdv3_2.Comprobante.Namespace) Then
+                ' 3.2 and 3.3 share the namespace, so a text with it is read as 3.2 only when it
+                ' carries no 3.3 version attribute.
+                If InStr(1, CFDXML, cfdv3_2.Comprobante.Namespace) > 0 AndAlso InStr(1, CFDXML, "Version=""3.3""") = 0 AndAlso InStr(1, CFDXML, "Version='3.3'") = 0 Then
                     Try
                         If Not String.IsNullOrEmpty(XmlPath) Then
                             Dim Comprobante As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(XmlPath)
@@ -34,8 +34,8 @@ Namespace Business
                             Dim AllCodes As New List(Of String)
 
                             For Each cc As cfdv3_2.ComprobanteConcepto In Comprobante.Conceptos
-                                cc.noIdentificacion = Funciones.sqlEscape(cc.noIdentificacion)
-                                noIdentificacion = If(Not String.IsNullOrEmpty(cc.noIdentificacion), cc.noIdentificacion, "No.Id.")
+                                Dim escapedId As String = Funciones.sqlEscape(cc.noIdentificacion)
+                                noIdentificacion = If(Not String.IsNullOrEmpty(escapedId), escapedId, "No.Id.")
 
                                 ' Each code is kept once, so the catalog lookup below receives a
                                 ' list of distinct codes. Concepts without a code all share the
@@ -62,7 +62,7 @@ Namespace Business
                                 ' built.
                                 If Not Productos.Exists(Function(x) x.Code.ToUpper = noIdentificacioncMostrar.ToUpper) Then
                                     Dim dr As DataRow()
-                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & ComprobanteConcepto.noIdentificacion & "'")
+                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & noIdentificacioncMostrar & "'")
                                     ' This skips a concept whose code was already added earlier in
                                     ' this same invoice, so each new product appears once in the
                                     ' result.
@@ -101,8 +101,8 @@ Namespace Business
                             Dim AllCodes As New List(Of String)
 
                             For Each cc As cfdv3_3.ComprobanteConcepto In Comprobante.Conceptos
-                                cc.NoIdentificacion = Funciones.sqlEscape(cc.NoIdentificacion)
-                                noIdentificacion = If(Not String.IsNullOrEmpty(cc.NoIdentificacion), cc.NoIdentificacion, "No.Id.")
+                                Dim escapedId As String = Funciones.sqlEscape(cc.NoIdentificacion)
+                                noIdentificacion = If(Not String.IsNullOrEmpty(escapedId), escapedId, "No.Id.")
                                 If Not AllCodes.Contains(noIdentificacion) Then
                                     AllCodes.Add(noIdentificacion)
                                 End If
@@ -118,7 +118,7 @@ Namespace Business
                                 Dim noIdentificacioncMostrar As String = If(Not String.IsNullOrEmpty(ComprobanteConcepto.NoIdentificacion), ComprobanteConcepto.NoIdentificacion, "No.Id.")
                                 If Not Productos.Exists(Function(x) x.Code.ToUpper = noIdentificacioncMostrar.ToUpper) Then
                                     Dim dr As DataRow()
-                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & ComprobanteConcepto.NoIdentificacion & "'")
+                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & noIdentificacioncMostrar & "'")
                                     If dr Is Nothing OrElse dr.Count <= 0 Then
                                         ' Concepts whose ClaveProdServ equals "SIN IMPUESTOS"
                                         ' never produce a catalog row, even when their code is
@@ -159,7 +159,7 @@ Namespace Business
                 Dim CFDXML As String = CLS_ComprobanteInfo.CFDXML
 
 
-                If InStr(1, CFDXML, cfdv3_3.Comprobante.Namespace) Or InStr(1, CFDXML, cfdv3_2.Comprobante.Namespace) Then
+                If InStr(1, CFDXML, cfdv3_2.Comprobante.Namespace) > 0 AndAlso InStr(1, CFDXML, "Version=""3.3""") = 0 AndAlso InStr(1, CFDXML, "Version='3.3'") = 0 Then
                     Try
                         If Not String.IsNullOrEmpty(XmlPath) Then
                             Dim Comprobante As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(XmlPath)
@@ -183,7 +183,7 @@ Namespace Business
 
                                 If Productos Is Nothing OrElse Productos.Count <= 0 Then
                                     Dim dr As DataRow()
-                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & ComprobanteConcepto.noIdentificacion & "'")
+                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & noIdentificacion & "'")
                                     If dr Is Nothing OrElse dr.Count <= 0 Then
                                         Dim Row As DataRow
                                         Row = BookDataSet.HeaderTable.NewRow
@@ -219,7 +219,7 @@ Namespace Business
 
                                 If Productos Is Nothing OrElse Productos.Count <= 0 Then
                                     Dim dr As DataRow()
-                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & ComprobanteConcepto.NoIdentificacion & "'")
+                                    dr = BookDataSet.HeaderTable.Select("Codigo = '" & noIdentificacion & "'")
                                     If dr Is Nothing OrElse dr.Count <= 0 Then
                                         Dim Row As DataRow
                                         Row = BookDataSet.HeaderTable.NewRow
@@ -286,18 +286,19 @@ Namespace Business
                 ' Otherwise the caller's reference is replaced below.
                 If Not BookDataSet Is Nothing AndAlso Not (BookDataSet.HeaderTable Is Nothing OrElse BookDataSet.HeaderTable.Rows.Count = 0) Then
                     If Not (New_BookDataSet Is Nothing OrElse New_BookDataSet.HeaderTable Is Nothing OrElse New_BookDataSet.HeaderTable.Rows.Count = 0) Then
-                        ' Only the first row of the new set is copied. Any further new products
-                        ' from the same invoice are not merged.
-                        Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
-                        For Each c As DataColumn In New_BookDataSet.HeaderTable.Columns
-                            ' Columns are copied by name from the new set. The DataRow indexer
-                            ' throws if the caller's table lacks one of those columns.
-                            Row(c.ColumnName) = New_BookDataSet.HeaderTable.Rows(0)(c.ColumnName)
+                        ' Every row of the new set is copied.
+                        For Each NewRow As DataRow In New_BookDataSet.HeaderTable.Rows
+                            Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
+                            For Each c As DataColumn In New_BookDataSet.HeaderTable.Columns
+                                ' Columns are copied by name from the new set. The DataRow indexer
+                                ' throws if the caller's table lacks one of those columns.
+                                Row(c.ColumnName) = NewRow(c.ColumnName)
+                            Next
+                            Dim dr() As DataRow = BookDataSet.HeaderTable.Select("Codigo = '" + Row("Codigo") + "'")
+                            ' A code that is already present is skipped.
+                            If Not dr Is Nothing AndAlso dr.Count >= 1 Then Continue For
+                            BookDataSet.HeaderTable.Rows.Add(Row)
                         Next
-                        Dim dr() As DataRow = BookDataSet.HeaderTable.Select("Codigo = '" + Row("Codigo") + "'")
-                        ' A code that is already present leaves the caller's dataset unchanged.
-                        If Not dr Is Nothing AndAlso dr.Count >= 1 Then Return True
-                        BookDataSet.HeaderTable.Rows.Add(Row)
                     End If
                 Else
                     ' The caller's variable is overwritten by the new set, which may itself be
