@@ -83,7 +83,7 @@ Partial Public Class CLS_AdditionalComponentsBAL
             End If
 
 
-            Dim fields As String() = New String() {Me.Fields.SupplierFiscalCode, Me.Fields.SupplierName, Me.Fields.SupplierDistrict, Me.Fields.SupplierZone, Me.Fields.SupplierCountry, Me.Fields.SupplierCode, Me.Fields.SupplierEmail, Me.Fields.SupplierPhone}
+            Dim fields As String() = New String() {Me.Fields.SupplierFiscalCode, Me.Fields.SupplierName, Me.Fields.SupplierAddress, Me.Fields.SupplierDistrict, Me.Fields.SupplierZone, Me.Fields.SupplierCountry, Me.Fields.SupplierCode, Me.Fields.SupplierEmail, Me.Fields.SupplierPhone}
             For Each field As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields In tpl.Fields
                 If fields.Contains(field.FieldName) Then
                     Select Case field.FieldName
