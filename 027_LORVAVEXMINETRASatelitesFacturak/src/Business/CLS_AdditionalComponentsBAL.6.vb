@@ -25,7 +25,7 @@ Namespace Business
                 ' InStr returns the 1-based position of the marker or 0, so any non-zero result
                 ' counts as a match. The 3.2 test runs first, so a text containing both markers is
                 ' handled as 3.2.
-                If InStr(1, Comprobante.CFDXML, "Version=""3.2""") Or InStr(1, Comprobante.CFDXML, "Version=""3.2""") Then
+                If InStr(1, Comprobante.CFDXML, "Version=""3.2""") Or InStr(1, Comprobante.CFDXML, "version=""3.2""") Then
                     Try
                         If Not String.IsNullOrEmpty(XmlPath) Then
                             Dim CFDBAL As New CLS_ReciboBAL
@@ -339,24 +339,26 @@ Namespace Business
                         If bookDSet Is Nothing OrElse bookDSet.HeaderTable Is Nothing OrElse bookDSet.HeaderTable.Rows.Count <= 0 Then
                             Return True
                         Else
-                            Dim newRow As DataRow = BookDataSet.HeaderTable.NewRow
-
                             With bookDSet
-                                ' Values are copied by column name from the built table. Every
-                                ' column of bookDSet must exist in BookDataSet.HeaderTable, or the
-                                ' assignment throws.
-                                For Each col As DataColumn In .HeaderTable.Columns
-                                    newRow(col.ColumnName) = .HeaderTable.Rows(0)(col.ColumnName)
+                                For Each srcRow As DataRow In .HeaderTable.Rows
+                                    Dim newRow As DataRow = BookDataSet.HeaderTable.NewRow
+
+                                    ' Values are copied by column name from the built table. Every
+                                    ' column of bookDSet must exist in BookDataSet.HeaderTable, or the
+                                    ' assignment throws.
+                                    For Each col As DataColumn In .HeaderTable.Columns
+                                        newRow(col.ColumnName) = srcRow(col.ColumnName)
+                                    Next
+
+                                    ' The caller's dataset is checked on Code only, so a row whose code is
+                                    ' already present is not added again.
+                                    Dim rowArray() As DataRow = BookDataSet.HeaderTable.Select(CLS_BookConstants.FIELD_Code + "='" + newRow(CLS_BookConstants.FIELD_Code) + "'")
+
+                                    If rowArray Is Nothing OrElse rowArray.Count < 1 Then
+                                        BookDataSet.HeaderTable.Rows.Add(newRow)
+                                    End If
                                 Next
                             End With
-
-                            ' The caller's dataset is checked on Code only, so a row whose code is
-                            ' already present is not added again.
-                            Dim rowArray() As DataRow = BookDataSet.HeaderTable.Select(CLS_BookConstants.FIELD_Code + "='" + newRow(CLS_BookConstants.FIELD_Code) + "'")
-
-                            If rowArray Is Nothing OrElse rowArray.Count < 1 Then
-                                BookDataSet.HeaderTable.Rows.Add(newRow)
-                            End If
                         End If
                     End If
                 Else
