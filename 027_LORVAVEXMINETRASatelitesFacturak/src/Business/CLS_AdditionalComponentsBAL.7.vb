@@ -416,7 +416,7 @@ Partial Public Class CLS_AdditionalComponentsBAL
 
                     ' Single quotes are doubled so the value cannot end the string literal in the
                     ' DataTable.Select filter. For example, O'Neil becomes 'O''Neil'.
-                    Dim MySuppliers() As DataRow = BookDataSet.HeaderTable.Select("Nombre = '" + Convert.ToString(ndr.Item(eSupplier_RFC)).Replace("'", "''") + "'")
+                    Dim MySuppliers() As DataRow = BookDataSet.HeaderTable.Select(eSupplier_RFC + " = '" + Convert.ToString(ndr.Item(eSupplier_RFC)).Replace("'", "''") + "'")
 
                     ' The row is added only when the filter finds no match, so repeated calls with
                     ' the same value do not add duplicates to the caller's table.
