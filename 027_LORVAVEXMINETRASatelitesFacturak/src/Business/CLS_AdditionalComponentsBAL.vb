@@ -78,7 +78,6 @@ Partial Public Class CLS_AdditionalComponentsBAL
                         End Try
                     End If
                 Next
-                Throw New Exception("El campo Marcar como Impresa no existe en la tabla/vista VentasHorizontal")
             End If
         Catch ex As Exception
             Throw New Exception(ex.Message)
