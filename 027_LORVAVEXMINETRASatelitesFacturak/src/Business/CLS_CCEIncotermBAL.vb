@@ -191,7 +191,9 @@ Namespace Business
                 Dim dt As DataTable = ds.Tables(0)
 
                 m_dal.VerifyData(dt)
+                Return True
             End If
+            Return False
         End Function
 
 #End Region
@@ -214,6 +216,7 @@ Namespace Business
                 copyOK = True
             Catch
             End Try
+            wUp.Dispose()
             If Not copyOK Then
                 ' Si no hay conexión a la la red, se copia el archivo de los recursos
                 CLS_FileAccess.WriteFile(fileName, My.Resources.cce_incoterm)
