@@ -122,7 +122,7 @@ Namespace Business
                 fldF = New CLS_Template_Fields
                 With fldF
                     .Coord_X = 5
-                    .Coord_Y = 25
+                    .Coord_Y = 45
                     .Description = Constantes.Descripcion
                     .FieldName = Constantes.Descripcion
                     .FieldType = Constantes.FieldTypeMemo
@@ -131,7 +131,7 @@ Namespace Business
                     .Letter = String.Empty
                     .Read_Only = False
                     .SectionType = "E"c
-                    .TabIndex = 10
+                    .TabIndex = 15
                     .Width = 112
                     .ActualizaChecka = True
                 End With
@@ -210,7 +210,9 @@ Namespace Business
                 Dim dt As DataTable = ds.Tables(0)
 
                 m_dal.VerifyData(dt)
+                Return True
             End If
+            Return False
         End Function
 
 #End Region
@@ -233,6 +235,7 @@ Namespace Business
                 copyOK = True
             Catch
             End Try
+            wUp.Dispose()
             If Not copyOK Then
                 ' Si no hay conexión a la la red, se copia el archivo de los recursos
                 CLS_FileAccess.WriteFile(fileName, My.Resources.cce_localidad)
