@@ -190,7 +190,9 @@ Namespace Business
                 Dim dt As DataTable = ds.Tables(0)
 
                 m_dal.VerifyData(dt)
+                Return True
             End If
+            Return False
         End Function
 
 #End Region
