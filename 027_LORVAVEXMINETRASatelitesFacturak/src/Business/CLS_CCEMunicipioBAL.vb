@@ -92,7 +92,7 @@ Namespace Business
                 With _TmpFlds
 
                     .Coord_X = 5
-                    .Coord_Y = 25
+                    .Coord_Y = 45
 
                     .Description = "Fecha_Cambio"
                     .FieldName = "Fecha_Cambio"
@@ -102,7 +102,7 @@ Namespace Business
                     .Letter = String.Empty
                     .Read_Only = False
                     .SectionType = "E"
-                    .TabIndex = 10
+                    .TabIndex = 15
                     .Width = 112
                     .ActualizaChecka = True
 
@@ -166,8 +166,10 @@ Namespace Business
 
                 Dim dt As DataTable = DStmp.Tables(0)
                 cceMunicipioesDAL.VerifyData(dt)
+                Return True
 
             End If
+            Return False
         End Function
 
         Public Function GetData() As DataTable
