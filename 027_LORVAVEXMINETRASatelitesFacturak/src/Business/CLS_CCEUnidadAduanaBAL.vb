@@ -141,8 +141,10 @@ Namespace Business
 
                 Dim dt As DataTable = DStmp.Tables(0)
                 cceUnidadAduanasDAL.VerifyData(dt)
+                Return True
 
             End If
+            Return False
         End Function
         Public Function GetData() As DataTable
             Dim _sheetName As String = "XMLUnidadAduana.xlsx"
