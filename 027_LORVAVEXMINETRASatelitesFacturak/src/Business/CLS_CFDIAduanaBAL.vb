@@ -142,8 +142,10 @@ Namespace Business
 
                 Dim dt As DataTable = DStmp.Tables(0)
                 cfdiAduanasDAL.VerifyData(dt)
+                Return True
 
             End If
+            Return False
         End Function
 
         Public Function GetData() As DataTable
