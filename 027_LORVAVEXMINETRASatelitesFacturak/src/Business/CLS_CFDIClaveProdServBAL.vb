@@ -153,6 +153,7 @@ Namespace Business
             If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
                 Dim Tabla As DataTable = ds.Tables(0)
                 dal.VerifyData(Tabla)
+                Return True
             End If
 
 
@@ -255,6 +256,7 @@ Namespace Business
             Dim serieBal = New BusinessLayer.CLS_SerieBAL
             For Each serie As CLS_SerieInfo In serieBal.GetSeries
                 Dim bookInfo As CLS_BookInfo = bookBL.GetBook(serie.BookId)
+                If bookInfo Is Nothing Then Continue For
                 Dim tf As New CLS_Template_Fields()
                 Dim dal = New DataLayer.CLS_CFDIClaveProdServDAL()
                 Dim heplID As Integer = 0
@@ -288,8 +290,8 @@ Namespace Business
         End Sub
 
         ''' <summary>
-        ''' Replaces the whole catalog table with the given rows. Returns True whether the load
-        ''' committed or rolled back.
+        ''' Replaces the whole catalog table with the given rows. Returns True when the load
+        ''' committed and False when it rolled back.
         ''' </summary>
         Public Function VerifyData(TablaClaveProdServ As DataTable, splashscreen As DevExpress.XtraSplashScreen.SplashScreenManager) As Boolean
             Using bdConnection As SqlConnection = New SqlConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
@@ -351,6 +353,7 @@ Namespace Business
                 Catch
                     ' Any error, including one from the HELPID update, also undoes the truncate.
                     bdTransaction.Rollback()
+                    Return False
                 Finally
                     If (bdConnection.State = ConnectionState.Open) Then
                         bdConnection.Close()
