@@ -172,7 +172,9 @@ Namespace Business
             If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
                 Dim Tabla As DataTable = ds.Tables(0)
                 dal.VerifyData(Tabla)
+                Return True
             End If
+            Return False
         End Function
 
         Public Function GetData() As DataTable
@@ -188,6 +190,7 @@ Namespace Business
                 web.DownloadFile(New Uri(urlData), pathExcel)
                 IsDown = True
             Catch : End Try
+            web.Dispose()
             ' When the download fails, the embedded copy is written to the same path, so a sheet
             ' is read either way.
             If Not IsDown Then
@@ -253,7 +256,7 @@ Namespace Business
                 ' The help id is fetched again for every series.
                 heplID = dal.GetClaveUnidadHelp()
                 Try
-                    If (heplID > 0) Then
+                    If (heplID > 0 AndAlso bookInfo IsNot Nothing) Then
                         With tf
                             .FieldName = "CLAVEUNIDAD"
                             .SectionType = "D"
