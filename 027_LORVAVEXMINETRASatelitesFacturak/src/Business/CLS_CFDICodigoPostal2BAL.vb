@@ -207,7 +207,8 @@ Public Class CLS_CFDICodigoPostal2BAL
     Public Function VerifyData() As Boolean
         Dim strFilename As String = Path.Combine(Environment.CurrentDirectory, "CFDICodigoPostal2.xlsx")
 
-        Dim dsExcel As DataSet = CLS_Excel.GetExcelDataXLSX(strFilename)
+        Dim dsExcel As New DataSet
+        dsExcel.Tables.Add(GetData().Copy())
 
         If File.Exists(strFilename) Then
             File.Delete(strFilename)
@@ -230,6 +231,7 @@ Public Class CLS_CFDICodigoPostal2BAL
         Try
             WebClient.DownloadFile(New Uri(strFileURL1), strFilenameCodigoPostal2)
         Catch ex As Exception
+            Throw New Exception(String.Format("Error al descargar el catalogo: [{0}]", ex.Message), ex)
 
         End Try
 
