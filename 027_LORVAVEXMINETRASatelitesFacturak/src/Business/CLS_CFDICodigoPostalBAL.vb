@@ -244,7 +244,7 @@ Public Class CLS_CFDICodigoPostalBAL
         Try
             WebClient.DownloadFile(New Uri(strFileURL1), strFilenameCodigoPostal)
         Catch ex As Exception
-
+            Throw New Exception(String.Format("Error al descargar el catálogo: [{0}]", ex.Message), ex)
         End Try
         Dim dsExcel As DataSet = CLS_Excel.GetExcelDataXLSX(strFilenameCodigoPostal)
         If File.Exists(strFilenameCodigoPostal) Then
