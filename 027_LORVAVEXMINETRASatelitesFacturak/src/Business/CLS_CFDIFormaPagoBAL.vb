@@ -73,7 +73,7 @@ Public Class CLS_CFDIFormaPagoBAL
             m_Catalogo = c_CFDIFormaPagoDAL.GetCatalogo
         End If
         Dim claveFiltro As String = If(ClaveFormaPago, String.Empty).Replace("'", "''")
-        Dim rowss() As DataRow = m_Catalogo.Select(String.Format("Clave = '{0}' AND BookName = '{1}'", claveFiltro, "Clave"), String.Empty, DataViewRowState.CurrentRows)
+        Dim rowss() As DataRow = m_Catalogo.Select(String.Format("Clave = '{0}'", claveFiltro), String.Empty, DataViewRowState.CurrentRows)
         If rowss IsNot Nothing AndAlso rowss.Length > 0 Then
             Return True
         End If
@@ -240,6 +240,8 @@ Public Class CLS_CFDIFormaPagoBAL
             dowonload = True
         Catch ex As Exception
 
+        Finally
+            WebClient.Dispose()
         End Try
         If dowonload = False Then
             CLS_FileAccess.WriteFile(strFilenameCFDIFormaPago, My.Resources.CFDIFormaPago)
