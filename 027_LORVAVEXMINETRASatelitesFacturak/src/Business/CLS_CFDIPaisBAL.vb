@@ -204,7 +204,9 @@ Public Class CLS_CFDIPaisBAL
 
             Dim dt As DataTable = ds.Tables(0)
             m_eFacturaDAL.VerifyData(dt)
+            Return True
         End If
+        Return False
 
 
     End Function
@@ -228,6 +230,7 @@ Public Class CLS_CFDIPaisBAL
             result = True
         Catch
         End Try
+        clientDownloader.Dispose()
         If result = False Then
             Procnasa.BusinessLayer.CLS_FileAccess.WriteFile(OpenFileDirectory, My.Resources.CFDIPais)
         End If
@@ -299,6 +302,7 @@ Public Class CLS_CFDIPaisBAL
             Dim lFields As CoreFoundation.eBook.BusinessLayer.CLS_Template_Field_Collection
 
             lBook = lBookBR.GetBook(serie.BookId)
+            If lBook Is Nothing Then Continue For
 
             lTemplateFields = New CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields
             Dim lEntDAL As New CLS_CFDIPaisDAL
