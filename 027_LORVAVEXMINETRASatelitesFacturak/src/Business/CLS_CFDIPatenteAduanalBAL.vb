@@ -25,7 +25,7 @@ Public Class CLS_CFDIPatenteAduanalBAL
         ' The column here is ClavePatenteAduana, not the parameter's spelling. Select gives an
         ' empty array when no row matches.
         Dim lrows As DataRow() = m_DataTable.Select(String.Format("ClavePatenteAduana = '{0}' AND Situacion = '{1}'",
-                                                                    ClavePatenteAduanal,
+                                                                    Replace(ClavePatenteAduanal, "'", "''"),
                                                                     CLS_DBValues.Situacion_Valor))
         Return lrows IsNot Nothing AndAlso lrows.Length > 0
 
@@ -146,7 +146,9 @@ Public Class CLS_CFDIPatenteAduanalBAL
 
             Dim dt As DataTable = ds.Tables(0)
             m_DL.VerifyData(dt)
+            Return True
         End If
+        Return False
 
 
     End Function
