@@ -135,6 +135,7 @@ Namespace Business
 			If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
 				Dim dt As DataTable = ds.Tables(0)
 				mDAL.VerifyData(dt)
+				Return True
 			End If
 
 		End Function
@@ -158,6 +159,7 @@ Namespace Business
 				LogDescarga = True
 			Catch ex As Exception
 			End Try
+			wcDescarga.Dispose()
 
 			If LogDescarga = False Then
 				CLS_FileAccess.WriteFile(DestinationFolder, GetCatalogoTipoComprobanteXlsx())
