@@ -184,8 +184,9 @@ Namespace Business
 			If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
 				Dim dt As DataTable = ds.Tables(0)
 				mDAL.VerifyData(dt)
+				Return True
 			End If
-
+			Return False
 		End Function
 		Public Function GetData() As DataTable
 			Dim DestinationFolder As String
@@ -206,6 +207,7 @@ Namespace Business
 				LogDescarga = True
 			Catch ex As Exception
 			End Try
+			wcDescarga.Dispose()
 
 
 			If LogDescarga = False Then
