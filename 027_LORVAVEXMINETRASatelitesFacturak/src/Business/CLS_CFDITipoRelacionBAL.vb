@@ -132,7 +132,9 @@ Namespace Business
 			If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
 				Dim dt As DataTable = ds.Tables(0)
 				mDAL.VerifyData(dt)
+				Return True
 			End If
+			Return False
 
 		End Function
 		Public Function GetData() As DataTable
@@ -153,6 +155,8 @@ Namespace Business
 				wcDescarga.DownloadFile(New System.Uri(link), DestinationFolder)
 				LogDescarga = True
 			Catch ex As Exception
+			Finally
+				wcDescarga.Dispose()
 			End Try
 
 			If LogDescarga = False Then
