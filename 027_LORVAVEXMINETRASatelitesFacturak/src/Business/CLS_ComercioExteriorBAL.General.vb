@@ -219,6 +219,7 @@ Public Class CLS_CCEColoniaBAL
 
             'verificamos'
             _dal.VerifyData(dt)
+            Return True
 
         End If
 
@@ -446,6 +447,7 @@ Public Class CLS_CCEEstadoBAL
 
             'verificamos'
             _dal.VerifyData(dt)
+            Return True
 
         End If
 
@@ -773,6 +775,7 @@ Public Class CLS_CCEFraccionArancelariaBAL
 
             'verificamos'
             _dal.VerifyData(dt)
+            Return True
 
         End If
 
