@@ -290,8 +290,8 @@ Namespace Business
             Pago.IsGenerated = 0
 
             Pago.RFC = Operation.Receptor.Rfc
-            Pago.ComprobanteId = Operation.CfdBookId
-            Pago.ComprobanteBookId = Operation.CfdId
+            Pago.ComprobanteId = Operation.CfdId
+            Pago.ComprobanteBookId = Operation.CfdBookId
             ' The Pago is inserted first because its returned id becomes the related document's
             ' OperacionId.
             PagoId = Insert2(Pago)
@@ -635,7 +635,7 @@ Namespace Business
                             ' A Save result of zero or less counts as failure and rolls the
                             ' transaction back.
                             If (New CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}).Save(CfdRecord, SQLCmdWT) <= 0 Then
-                                Throw New Exception(String.Format("No se pudo insertar el comprobante serie {0}, folio {1} en la tabla de comprobantes", NumeroFolio, PROCNASA.GLOBAL.TERM.COMP_FISCAL_DIGITAL))
+                                Throw New Exception(String.Format("No se pudo insertar el comprobante serie {0}, folio {1} en la tabla de comprobantes", SerieInfo.Serie, NumeroFolio))
                             End If
                             If esProduccion Then
                                 ' Runs after the save, so the invoice-control row is marked only
@@ -668,6 +668,13 @@ Namespace Business
                     Throw ex
                 End Try
             Catch ex As Exception
+                If SQLCmdWT IsNot Nothing AndAlso SQLCmdWT.Transaction IsNot Nothing Then
+                    Try
+                        SQLCmdWT.RollBackTransaction()
+                        SQLCmdWT.Dispose()
+                    Catch
+                    End Try
+                End If
                 ' Logging failures are ignored so they never hide the original error. Callers
                 ' receive a plain Exception that carries the message and stack trace as text.
                 Dim Bitacora As New CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
@@ -940,7 +947,7 @@ Namespace Business
             ' In Visual Basic a Nothing string compares equal to String.Empty, so Nothing also
             ' skips the related-CFDI fields.
             If UUIDCFDIRelacionado <> String.Empty Then
-                Operaciones.TipoRelacionCFDIRelacionado = "HOLA"
+                Operaciones.TipoRelacionCFDIRelacionado = "04"
                 Operaciones.UUIDCFDIRelacionado = UUIDCFDIRelacionado
             End If
             Operaciones.Receptor = New CLS_ClienteInfo
