@@ -599,14 +599,18 @@ Public Class CLS_InterfazSql_BAL
 
         FilerEnd = String.Empty
         If Maxdate >= MinimumDate Then
-            ' Because the upper bound is midnight, a datetime column compared with it excludes
-            ' rows later on that same day.
-            FilerEnd = String.Format("{0} <= '{1}'", FieldDate, Maxdate.ToString("yyyyMMdd"))
+            ' The upper bound is midnight of the following day, compared with "<", so rows later
+            ' on the end day are kept. The last representable day keeps "<=".
+            If Maxdate.Date < Date.MaxValue.Date Then
+                FilerEnd = String.Format("{0} < '{1}'", FieldDate, Maxdate.AddDays(1).ToString("yyyyMMdd"))
+            Else
+                FilerEnd = String.Format("{0} <= '{1}'", FieldDate, Maxdate.ToString("yyyyMMdd"))
+            End If
         End If
 
         Filer = FilerStart
         ' " AND " is added only when both bounds exist. Both present give "F >= 'yyyyMMdd' AND F
-        ' <= 'yyyyMMdd'", one gives that single condition, and neither gives an empty string,
+        ' < 'yyyyMMdd'", one gives that single condition, and neither gives an empty string,
         ' which callers must accept as "no filter".
         If Not String.IsNullOrEmpty(Filer) AndAlso Not String.IsNullOrEmpty(FilerEnd) Then
             Filer += " AND "
@@ -627,7 +631,7 @@ Public Class CLS_InterfazSql_BAL
 
             'de haber un error no consideramos la fecha mas vieja
             If Not Table Is Nothing Then
-                If Table.Rows.Count > 0 Then
+                If Table.Rows.Count > 0 AndAlso Not IsDBNull(Table.Rows(0).Item(0)) Then
                     Return Table.Rows(0).Item(0)
                 End If
             End If
