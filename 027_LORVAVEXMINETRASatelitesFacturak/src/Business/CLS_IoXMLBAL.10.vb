@@ -75,8 +75,7 @@ Namespace Business
                 CompaniaActual = bizCompania.GetCompaniaInfo
                 ListIdSelected = New List(Of String)
                 ' These schema tables are fetched once and the same DataTable instances are
-                ' registered with the new DAL each batch, so rows added in one batch stay in them
-                ' for the next.
+                ' registered with the new DAL each batch, whose AddDTToProcessG empties them.
                 dtNomina = bgMaestra.GetTableSchemaG(bizGMaestrasBase.BookName, Facturak.Constants.OrigenData.Nomina)
                 dsComprobantes = bgMaestra.GetTableSchemaG(bizgComprobante.BookName, Facturak.Constants.OrigenData.Nomina)
                 dtNominaIds = bgMaestra.GetTableSchemaG(bizgComprobante.BookName, Facturak.Constants.OrigenData.Nomina)
@@ -160,7 +159,7 @@ Namespace Business
                                     If String.IsNullOrEmpty(UUID) Then
                                         errorCount += 1
                                     Else
-                                        If Not strlistId.Contains("UUID") Then
+                                        If Not strlistId.Contains("''" + UUID + "''") Then
                                             Dim drr = lsDtict.NewRow
                                             drr("Archivo") = file.FullName
                                             drr("UUID") = UUID
@@ -173,13 +172,15 @@ Namespace Business
                                             Else
                                                 strlistId = strlistId + "," + "''" + drr("UUID").ToString + "''"
                                             End If
+                                        Else
+                                            errorCount += 1
                                         End If
                                     End If
                                 Next
 
-                                ' NumError counts only files with an unreadable UUID. Files that
-                                ' fail inside the per-file Try block are recorded in the details
-                                ' list, not here.
+                                ' NumError counts files with an unreadable UUID or a UUID repeated
+                                ' in the import. Files that fail inside the per-file Try block are
+                                ' recorded in the details list, not here.
                                 BitacoraMultiempresa.NumError = errorCount
 
                                 ' Returns the UUIDs from the list that already exist in the
@@ -415,7 +416,7 @@ Namespace Business
                                                 ' If there is no Nomina table or no Version column,
                                                 ' dsry stays empty and no receipt rows are added for
                                                 ' this file.
-                                                If dsDataSetX IsNot Nothing And dsDataSetX.Tables.Contains("Nomina") And dsDataSetX.Tables("Nomina").Rows.Count > 0 Then
+                                                If dsDataSetX IsNot Nothing AndAlso dsDataSetX.Tables.Contains("Nomina") AndAlso dsDataSetX.Tables("Nomina").Rows.Count > 0 Then
                                                     If dsDataSetX.Tables("Nomina").Columns.Contains("Version") Then
                                                         ' Payroll Version12 may yield several datasets, and
                                                         ' each one after the first becomes an extra master
@@ -612,7 +613,7 @@ Namespace Business
                                                                 Next
                                                                 bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookDetailName).DataContent.Rows.Add(driw)
                                                                 bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookDetailName).DataContent.Rows(bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookDetailName).DataContent.Rows.Count - 1).BeginEdit()
-                                                                bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookName).DataContent.Rows(bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookName).DataContent.Rows.Count - 1)("IdRecibo") = bizGMaestras.IdComprobante
+                                                                bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookDetailName).DataContent.Rows(bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookDetailName).DataContent.Rows.Count - 1)("IdRecibo") = bizGMaestras.IdComprobante
                                                                 bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookDetailName).DataContent.Rows(bizGMaestras.BooksList.Find(Function(x) x.DataContent.TableName = bizgComprobante.BookDetailName).DataContent.Rows.Count - 1).EndEdit()
                                                             Next
                                                             ' After the increment, Rows(IdComprobante - 1) is
@@ -656,7 +657,7 @@ Namespace Business
                                             If String.IsNullOrEmpty(bitacora_detalle) Then
                                                 bitacora_detalle = bitacora_detalle & String.Format("Se importó el comprobante {0}", MaestraDt("File"))
                                             Else
-                                                bitacora_detalle = bitacora_detalle & String.Format(".\r\n Se importó el comprobante {0}", MaestraDt("File"))
+                                                bitacora_detalle = bitacora_detalle & String.Format("." & vbCrLf & " Se importó el comprobante {0}", MaestraDt("File"))
                                             End If
                                         End If
                                     Catch ex As Exception
@@ -720,9 +721,8 @@ Namespace Business
                                     Console.WriteLine(bitacora_detalle)
                                     bitacora_detalle = String.Empty
                                     If gc.ValidarEstatusSAT Then
-                                        ' This walks every row in dtNomina. The table is shared
-                                        ' across batches, so rows from earlier batches are
-                                        ' included.
+                                        ' This walks every row in dtNomina, which holds only the
+                                        ' rows of this batch.
                                         For Each r1 As DataRow In dtNomina.Rows
                                             Me.CambiarEstatusAnteriorSAT(r1)
                                         Next
@@ -749,8 +749,8 @@ Namespace Business
 
                 Dim bizbitacora As New CLS_BitacoraMultiempresa_BAL
                 BitacoraMultiempresa.details = ListDetailsBitacoraMultiempresa
-                ' The imported count subtracts only unreadable UUIDs. Files that failed later are
-                ' still counted here, and their status is in the details.
+                ' The imported count subtracts only unreadable and repeated UUIDs. Files that
+                ' failed later are still counted here, and their status is in the details.
                 BitacoraMultiempresa.NumImportados = Files.Count - BitacoraMultiempresa.NumError
                 BitacoraMultiempresa.FechaTerminacion = DateTime.Now
 
