@@ -98,10 +98,10 @@ Partial Public Class CLS_IoXMLBAL
 
         Dim GuardataObject As Object 'Aqui se guarda en Guardata
         GuardataObject = CreategMaestraObject(rw)
-        GuardataObject.UUID = rw.Item("UUID")
 
 
         If GuardataObject IsNot Nothing Then
+            GuardataObject.UUID = rw.Item("UUID")
             Dim EsEmitido As Boolean = True
             Dim ProyeccionBool As Boolean = False
 
@@ -200,8 +200,8 @@ Partial Public Class CLS_IoXMLBAL
         ''' ListUUID is split on ';'. A trailing separator yields an empty UUID that is processed
         ''' like any other. Each UUID gets its own transaction, so a failure rolls back only that
         ''' invoice. The result maps each failed UUID to its error message and is empty when all
-        ''' succeed. If the same UUID fails twice in one list, Hashtable.Add throws and the whole
-        ''' run returns Nothing.
+        ''' succeed. If the same UUID fails twice in one list, the later message replaces the
+        ''' earlier one.
         ''' </summary>
         Public Function StartImportation(ByVal ListUUID As String, ByVal ConnectionString As String, ByVal Origen As String) As Hashtable
             Try
@@ -221,6 +221,7 @@ Partial Public Class CLS_IoXMLBAL
                 For i As Integer = 0 To arrListUUID.Length - 1
                     Dim UUID As String = arrListUUID(i)
                     ComprobanteInfo = New CLS_ComprobanteInfo()
+                    Bitacora = New CLS_BitacoraInfo()
 
                     ' Created per UUID and disposed in Finally whether the invoice succeeded or
                     ' failed.
@@ -336,9 +337,9 @@ Partial Public Class CLS_IoXMLBAL
                             GuardataObject.ID = gMaestraBAL.Save(GuardataObject, Nothing, Nothing, ConnectionString)
 
 
-                            ' Needs a saved ID and a stored type that reads "PAGO" in any letter
-                            ' case.
-                            If GuardataObject.ID > 0 AndAlso GuardataObject.TipoComprobante.ToUpper() = "PAGO" Then
+                            ' Needs a saved ID and a stored type that reads "PAGO" or "P" in any
+                            ' letter case.
+                            If GuardataObject.ID > 0 AndAlso (GuardataObject.TipoComprobante.ToUpper() = "PAGO" OrElse GuardataObject.TipoComprobante.ToUpper() = "P") Then
                                 Save_Pago_Guardata(Origen, ConnectionString, GuardataObject.ID, ComprobanteInfo.UUID, GuardataObject.XML)
                             End If
 
@@ -421,7 +422,7 @@ Partial Public Class CLS_IoXMLBAL
                         End If
                     Catch ex As Exception
                         sqlTransaction.RollBackTransaction()
-                        dic.Add(UUID, ex.Message)
+                        dic(UUID) = ex.Message
                         Bitacora.Message = ex.Message
                     Finally
                         sqlTransaction.Dispose()
