@@ -47,6 +47,7 @@ Namespace Business
 
                     BitacoraInfo = New CLS_BitacoraInfo
 
+                    Transaction.Dispose()
                     Transaction = New CLS_SqlCommandWithTransaction(GuardataonnectionString)
                     Dim pagos = True
                     If Not String.IsNullOrEmpty(UUID) Then
@@ -75,8 +76,8 @@ Namespace Business
                             UpdateComprobanteTable(ComprobanteInfo, Origen, Transaction)
                             BitacoraInfo = FillBitacoraObject(gMaestraInfo)
                             BitacoraInfo.Message = "Actualizada la bandera IsInGuardata en [eFacturas.gComprobante]"
-                            ' The commit comes before the log save, so a log entry exists only for
-                            ' an update that was committed.
+                            ' The commit comes before the log save, so this entry is saved only for
+                            ' an update that was committed; an error's entry is saved by the Catch.
                             Transaction.CommitTransaction()
                             BitacoraBAL.Save(BitacoraInfo)
                         End If
@@ -99,6 +100,7 @@ Namespace Business
                         BitacoraInfo.XML = "No se pudo leer el nombre del XML del PDF o ZIP"
                     End If
                     BitacoraInfo.Message = ex.Message
+                    BitacoraBAL.Save(BitacoraInfo)
                 Finally
                     If Transaction IsNot Nothing Then
                         Transaction.Dispose()
@@ -252,7 +254,7 @@ Namespace Business
                         Try
                             ' Any failure here is ignored, so this step never changes the outcome
                             ' of the method.
-                            System.IO.File.Decrypt(filENAME)
+                            System.IO.File.Delete(filENAME)
                         Catch
                         End Try
 
