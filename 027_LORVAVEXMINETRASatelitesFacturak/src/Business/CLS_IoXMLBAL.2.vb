@@ -20,10 +20,10 @@ Namespace Business
             Try
                 Dim Comprobante As New CLS_ComprobanteInfo()
                 With Comprobante
-                    ' The double quotes become apostrophes, and every "utf-8" in the text becomes
+                    ' Every "utf-8" in the text becomes
                     ' "utf-16", not only the one in the declaration. The declared encoding then
                     ' matches the in-memory string that StringReader reads.
-                    .CFDXML = CLS_ImportCFDBAL.ReadTextFile(FullFileName, Nothing).Replace(ChrW(34), "'").Replace("utf-8", "utf-16")
+                    .CFDXML = CLS_ImportCFDBAL.ReadTextFile(FullFileName, Nothing).Replace("utf-8", "utf-16")
 
 
                     If Not String.IsNullOrEmpty(.CFDXML) Then
