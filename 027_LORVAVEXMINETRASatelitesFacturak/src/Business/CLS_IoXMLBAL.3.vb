@@ -114,7 +114,7 @@ Partial Public Class CLS_IoXMLBAL
                 Dim ndulldestinationfullfile As String = Path.Combine(FechaCarpeta, filtered)
 
                 'Movemos el archivo
-                If File.Exists(fullFileName) Then
+                If File.Exists(fullFileName) AndAlso Not String.Equals(Path.GetFullPath(fullFileName), Path.GetFullPath(ndulldestinationfullfile), StringComparison.OrdinalIgnoreCase) Then
                     ' File.Move in .NET Framework throws if the target exists, so any earlier copy
                     ' is deleted first.
                     If File.Exists(ndulldestinationfullfile) Then File.Delete(ndulldestinationfullfile)
@@ -308,9 +308,9 @@ Partial Public Class CLS_IoXMLBAL
                     .Informacion = p.a(917050937)
                     Dim Agrupacion As CLS_AgrupacionesInfo
                     Agrupacion = AgrupacionesBAL.GetAgrupacionSinClasificar(.Origen, .TipoComprobante)
-                    ' There is no fallback here: if no grouping matches, reading Id on Nothing
-                    ' throws.
-                    .AgrupacionId = Agrupacion.Id
+                    ' There is no fallback here: if no grouping matches, AgrupacionId keeps its
+                    ' default.
+                    If Agrupacion IsNot Nothing Then .AgrupacionId = Agrupacion.Id
                 End With
                 Return infoGMaestraInfo
             End If
