@@ -303,8 +303,10 @@ Partial Public Class CLS_IoXMLBAL
 
                 impuesto = String.Empty
 
-                ' Only "002", "003" and "ISR" match; anything else stores an empty name.
+                ' Only "001", "002", "003" and "ISR" match; anything else stores an empty name.
                 Select Case imp
+                    Case "001"
+                        impuesto = "ISR"
                     Case "002"
                         impuesto = "IVA"
                     Case "003"
