@@ -169,10 +169,9 @@ Partial Public Class CLS_IoXMLBAL
                                                     If blnValid.ToString Then o_Concepto.Ret_TipoFactor = drConceptoRet("TipoFactor").ToString
 
                                                     ' The withholding rate is read from the column
-                                                    ' "Tasa", while the transfer rate comes from
-                                                    ' "TasaoCuota".
-                                                    blnValid = ds.Tables("Retencion").Columns.Contains("Tasa")
-                                                    If blnValid.ToString Then o_Concepto.Ret_TasaoCuota = If(drConceptoRet("Tasa").ToString = String.Empty, 0I, drConceptoRet("Tasa").ToString)
+                                                    ' "TasaoCuota", as is the transfer rate.
+                                                    blnValid = ds.Tables("Retencion").Columns.Contains("TasaoCuota")
+                                                    If blnValid.ToString Then o_Concepto.Ret_TasaoCuota = If(drConceptoRet("TasaoCuota").ToString = String.Empty, 0I, drConceptoRet("TasaoCuota").ToString)
 
                                                     blnValid = ds.Tables("Retencion").Columns.Contains("Importe")
                                                     If blnValid.ToString Then o_Concepto.Ret_Importe = If(drConceptoRet("Importe").ToString = String.Empty, 0I, drConceptoRet("Importe").ToString)
@@ -244,15 +243,17 @@ Partial Public Class CLS_IoXMLBAL
             With gComprobanteInfo
                 .CondicionesDePago = comp.condicionesDePago
                 .Descuento = Convert.ToDouble(comp.descuento)
-                ' A file without DomicilioFiscal raises a NullReferenceException here and aborts
-                ' the load. The same holds for the receiver's Domicilio below.
-                .EmisorCalle = comp.Emisor.DomicilioFiscal.calle
-                .EmisorCodigoPostal = comp.Emisor.DomicilioFiscal.codigoPostal
-                .EmisorColonia = comp.Emisor.DomicilioFiscal.colonia
-                .EmisorEstado = comp.Emisor.DomicilioFiscal.estado
-                .EmisorMunicipio = comp.Emisor.DomicilioFiscal.municipio
-                .EmisorNoExterior = comp.Emisor.DomicilioFiscal.noExterior
-                .EmisorPais = comp.Emisor.DomicilioFiscal.pais
+                ' The issuer's DomicilioFiscal and the receiver's Domicilio below are optional and
+                ' are read only when present.
+                If comp.Emisor.DomicilioFiscal IsNot Nothing Then
+                    .EmisorCalle = comp.Emisor.DomicilioFiscal.calle
+                    .EmisorCodigoPostal = comp.Emisor.DomicilioFiscal.codigoPostal
+                    .EmisorColonia = comp.Emisor.DomicilioFiscal.colonia
+                    .EmisorEstado = comp.Emisor.DomicilioFiscal.estado
+                    .EmisorMunicipio = comp.Emisor.DomicilioFiscal.municipio
+                    .EmisorNoExterior = comp.Emisor.DomicilioFiscal.noExterior
+                    .EmisorPais = comp.Emisor.DomicilioFiscal.pais
+                End If
                 .EmisorRazonSocial = comp.Emisor.nombre
                 .EmisorRFC = comp.Emisor.rfc
                 .InvoiceDate = comp.fecha
@@ -268,14 +269,16 @@ Partial Public Class CLS_IoXMLBAL
                 For Each Traslado As cfdv3_2.ComprobanteImpuestosTraslado In comp.Impuestos.Traslados
                     If Traslado.impuesto = cfdv3_2.ComprobanteImpuestosTrasladoImpuesto.IVA Then .Iva += Convert.ToDouble(Traslado.importe)
                 Next
-                .NoCertificadoSAT = ds.Tables("cfdi:Comprobante").Rows(0).Item("noCertificado").ToString
-                .ReceptorCalle = comp.Receptor.Domicilio.calle
-                .ReceptorCodigoPostal = comp.Receptor.Domicilio.codigoPostal
-                .ReceptorColonia = comp.Receptor.Domicilio.colonia
-                .ReceptorEstado = comp.Receptor.Domicilio.estado
-                .ReceptorMunicipio = comp.Receptor.Domicilio.municipio
-                .ReceptorNoExterior = comp.Receptor.Domicilio.noExterior
-                .ReceptorPais = comp.Receptor.Domicilio.pais
+                .NoCertificadoSAT = ds.Tables("cfdi:Comprobante").Rows(0).Item("noCertificadoSAT").ToString
+                If comp.Receptor.Domicilio IsNot Nothing Then
+                    .ReceptorCalle = comp.Receptor.Domicilio.calle
+                    .ReceptorCodigoPostal = comp.Receptor.Domicilio.codigoPostal
+                    .ReceptorColonia = comp.Receptor.Domicilio.colonia
+                    .ReceptorEstado = comp.Receptor.Domicilio.estado
+                    .ReceptorMunicipio = comp.Receptor.Domicilio.municipio
+                    .ReceptorNoExterior = comp.Receptor.Domicilio.noExterior
+                    .ReceptorPais = comp.Receptor.Domicilio.pais
+                End If
                 .ReceptorRazonSocial = comp.Receptor.nombre
                 .ReceptorRFC = comp.Receptor.rfc
                 .SelloCFD = ds.Tables("cfdi:Comprobante").Rows(0).Item("sello").ToString
