@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Globalization
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
@@ -106,10 +107,10 @@ Namespace Business
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917051395))
                         If CBool(column.ToString()) Then
-                            ' An empty cell gives "" from ToString, and CDbl("") throws
-                            ' InvalidCastException. Numeric text is parsed with the current
+                            ' An empty cell gives "" from ToString, and parsing "" throws
+                            ' FormatException. Numeric text is parsed with the invariant
                             ' culture.
-                            gCD.Cantidad = CDbl(resRow(p.a(917051395)).ToString())
+                            gCD.Cantidad = Double.Parse(resRow(p.a(917051395)).ToString(), CultureInfo.InvariantCulture)
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917051408))
                         If CBool(column.ToString()) Then
@@ -117,7 +118,7 @@ Namespace Business
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917052386))
                         If CBool(column.ToString()) Then
-                            gCD.Importe = CDbl(resRow(p.a(917052386)).ToString())
+                            gCD.Importe = Double.Parse(resRow(p.a(917052386)).ToString(), CultureInfo.InvariantCulture)
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917065041))
                         If CBool(column.ToString()) Then
@@ -125,7 +126,7 @@ Namespace Business
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917065004))
                         If CBool(column.ToString()) Then
-                            gCD.valorUnitario = CDbl(resRow(p.a(917065004)).ToString())
+                            gCD.valorUnitario = Double.Parse(resRow(p.a(917065004)).ToString(), CultureInfo.InvariantCulture)
                         End If
 
                         ' Per-line transfer and retention values are set to zero or empty on this
@@ -190,7 +191,7 @@ Namespace Business
 
                 resultDS.ReadXml(xml)
 
-                Comprobante.serie = CStr(IIf(ComprobanteInfo IsNot Nothing, Comprobante.serie, String.Empty))
+                Comprobante.serie = CStr(IIf(Comprobante.serie IsNot Nothing, Comprobante.serie, String.Empty))
                 If gComprobanteInfo Is Nothing Then
                     gComprobanteInfo = New CLS_gComprobanteInfo()
                 End If
@@ -254,7 +255,7 @@ Namespace Business
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917051395))
                         If CBool(column.ToString()) Then
-                            gCD.Cantidad = CDbl(resRow(p.a(917051395)).ToString())
+                            gCD.Cantidad = Double.Parse(resRow(p.a(917051395)).ToString(), CultureInfo.InvariantCulture)
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917051408))
                         If CBool(column.ToString()) Then
@@ -262,7 +263,7 @@ Namespace Business
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917052386))
                         If CBool(column.ToString()) Then
-                            gCD.Importe = CDbl(resRow(p.a(917052386)).ToString())
+                            gCD.Importe = Double.Parse(resRow(p.a(917052386)).ToString(), CultureInfo.InvariantCulture)
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917065041))
                         If CBool(column.ToString()) Then
@@ -270,7 +271,7 @@ Namespace Business
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917065004))
                         If CBool(column.ToString()) Then
-                            gCD.valorUnitario = CDbl(resRow(p.a(917065004)).ToString())
+                            gCD.valorUnitario = Double.Parse(resRow(p.a(917065004)).ToString(), CultureInfo.InvariantCulture)
                         End If
                         gComprobanteDetalleInfoList.Add(gCD)
                     Next
