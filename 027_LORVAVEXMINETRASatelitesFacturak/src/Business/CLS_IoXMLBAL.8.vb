@@ -9,6 +9,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
+Imports System.Linq
 
 Namespace Business
 Partial Public Class CLS_IoXMLBAL
@@ -162,7 +163,7 @@ Partial Public Class CLS_IoXMLBAL
                             If (xmlDataSet.Tables.Contains("ConceptoImpuestos") AndAlso xmlDataSet.Tables("ConceptoImpuestos").Rows.Count > 0) Then
                                 Dim dtConceptoImpuestos As DataTable = xmlDataSet.Tables("ConceptoImpuestos")
                                 If dtConceptoImpuestos.Columns.Contains("Concepto_Id") Then
-                                    Dim drConceptos As DataRow() = dtConceptoImpuestos.[Select](String.Format("Comprobante_Id = '{0}'", drConceptoRow("Concepto_Id").ToString()))
+                                    Dim drConceptos As DataRow() = dtConceptoImpuestos.[Select](String.Format("Concepto_Id = '{0}'", drConceptoRow("Concepto_Id").ToString()))
                                     If drConceptos IsNot Nothing AndAlso drConceptos.Length > 0 Then
                                         ' -- Recorremos los impuestos
                                         For Each drConcepto As DataRow In drConceptos
@@ -290,11 +291,12 @@ Partial Public Class CLS_IoXMLBAL
         Dim FileName As String = Path.Combine(Directory.GetCurrentDirectory, String.Format("Cache/obj_{0}.xml", Rnd()))
         xmlDocument.Save(FileName)
 
-        Dim result As CLS_gComprobanteInfo = CreategComprobanteObject(FileName, Id)
-        ' The temporary file is deleted only when the overload returns; if it throws, the file
-        ' stays in Cache.
-        If File.Exists(FileName) Then File.Delete(FileName)
-        Return result
+        Try
+            Return CreategComprobanteObject(FileName, Id)
+        Finally
+            ' The temporary file is deleted whether the overload returns or throws.
+            If File.Exists(FileName) Then File.Delete(FileName)
+        End Try
     End Function
 
     ''' <summary>
@@ -374,7 +376,7 @@ Partial Public Class CLS_IoXMLBAL
                             If childNode.HasChildNodes Then
                                 ' Recorremos los nodos hijos de pagos
 
-                                For Each node As XmlNode In childNode.ChildNodes
+                                For Each node As XmlNode In childNode.ChildNodes.Cast(Of XmlNode)().ToList()
                                     ' Evaluamos que contenga la palabra PP o pago fisico
                                     If InStr(node.Name.ToString().ToUpper(), "PP".ToUpper()) > 0 _
                                         Or InStr(node.Name.ToString().ToUpper(), "pagof".ToUpper()) > 0 Then
@@ -401,7 +403,7 @@ Partial Public Class CLS_IoXMLBAL
 
                                 If InStr(interiorPagosRecorrido.Name.ToString().ToUpper(), "pago10:Pago".ToUpper()) > 0 Then
 
-                                    For Each nodoPago As XmlNode In interiorPagosRecorrido.ChildNodes
+                                    For Each nodoPago As XmlNode In interiorPagosRecorrido.ChildNodes.Cast(Of XmlNode)().ToList()
 
                                         If InStr(nodoPago.Name.ToString().ToUpper(), "pago10:DoctoRelacionado".ToUpper()) > 0 Then
                                             interiorPagosRecorrido.RemoveChild(nodoPago)
