@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Xml
 Imports System.Xml.Serialization
 Imports System.Xml.Xsl
@@ -56,7 +57,7 @@ Namespace Business
                                     'el TimbreFiscalDigital
 
                                     If ComprobanteChildNode.HasChildNodes Then
-                                        For Each ComplementoChildNode As XmlNode In ComprobanteChildNode.ChildNodes
+                                        For Each ComplementoChildNode As XmlNode In ComprobanteChildNode.ChildNodes.Cast(Of XmlNode)().ToList()
 
                                             If InStr(ComplementoChildNode.Name.ToString.ToUpper, CFDI_TimbreFiscalNODE.ToUpper) > 0 Or InStr(ComplementoChildNode.Name.ToString.ToUpper, REP_TimbreFiscalNODE.ToUpper) > 0 Then
                                                 ' Returning here skips the rewrite below, so CFDXML
@@ -82,7 +83,7 @@ Namespace Business
                                                 'SE LIMPIA EL CONTENIDO DEL DOCUEMNTO RELACIONADO
                                                 For Each ChildNodo As XmlNode In ComprobanteChildNode.ChildNodes
                                                     If InStr(ChildNodo.Name.ToString.ToUpper, "CFDiEdM_DocumentoRelacionadoNODE".ToUpper) > 0 Then
-                                                        For Each HIJOS As XmlNode In ChildNodo.ChildNodes
+                                                        For Each HIJOS As XmlNode In ChildNodo.ChildNodes.Cast(Of XmlNode)().ToList()
                                                             If InStr(HIJOS.Name.ToString.ToUpper, "CFDIEdM_CFDIsRelacionadosNode".ToUpper) > 0 Or InStr(HIJOS.Name.ToString.ToUpper, "CFDIEdM_CFDIsRelacionadosNodeCOLLECTION".ToUpper) > 0 Then
                                                                 ChildNodo.RemoveChild(HIJOS)
                                                             End If
@@ -91,7 +92,7 @@ Namespace Business
                                                     ' Bank nodes whose name also contains BANCOSBODY are
                                                     ' skipped, so their children are left as they are.
                                                     If InStr(ChildNodo.Name.ToString.ToUpper, Banco.ToUpper) > 0 And InStr(ChildNodo.Name.ToString.ToUpper, "BANCOSBODY".ToUpper) = 0 Then
-                                                        For Each HIJOS As XmlNode In ChildNodo.ChildNodes
+                                                        For Each HIJOS As XmlNode In ChildNodo.ChildNodes.Cast(Of XmlNode)().ToList()
                                                             If InStr(HIJOS.Name.ToString.ToUpper, CFDI_ConceptoBancarioNODE.ToUpper) > 0 Then
                                                                 ChildNodo.RemoveChild(HIJOS)
                                                             End If
