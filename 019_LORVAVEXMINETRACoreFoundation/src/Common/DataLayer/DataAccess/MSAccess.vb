@@ -172,7 +172,7 @@ Public Class MSAccess
             End Try
 
             Using sqlCmd As New OleDbCommand(Query, Connection)
-                Dim sdr As OleDbDataReader = sqlCmd.ExecuteReader
+                Using sdr As OleDbDataReader = sqlCmd.ExecuteReader
                 Dim schemaTable As DataTable = sdr.GetSchemaTable()
                 Dim DtRow As DataRow
                 If schemaTable IsNot Nothing AndAlso schemaTable.Rows.Count > 0 Then
@@ -196,6 +196,7 @@ Public Class MSAccess
                     End While
                 End If
                 sdr.Close()
+                End Using
             End Using
             Return DT
         Catch ex As Exception
