@@ -24,6 +24,24 @@ Public Class DatabaseJobTests
         Assert.True(Log.ExisteEnBitacora(Since, Now.AddMinutes(1), CLS_BitacoraInfo.eType.Error))
     End Sub
 
+    ''' <summary>The project check's last step records the product version, and it is read back.</summary>
+    <Fact>
+    Public Sub ProductVersionIsRecorded()
+        Dim Product As New Estuder.DataLayer.CLS_ProductInfo
+        Product.Insert(New Estuder.EntityObjects.CLS_ProductInfo With {.EstuderVersion = "5.2.2.4"})
+
+        Assert.Equal("5.2.2.4", Product.GetEntityObject().EstuderVersion)
+    End Sub
+
+    ''' <summary>An employee saved without a start date is stored and found by number.</summary>
+    <Fact>
+    Public Sub EmployeeWithoutStartDateIsStored()
+        Dim Employees As New eBook.BusinessLayer.DefaultBooks.CLS_EmployeeBAL
+        Employees.Save(New eBook.EntityObjects.DefaultBooks.CLS_EmployeeInfo With {.NumEmpleado = "E-7", .Nombre = "Ana"})
+
+        Assert.Equal("Ana", Employees.GetEmployeeByNumEmpleado("E-7").Nombre)
+    End Sub
+
     ''' <summary>A satellite installer that names its menu entries installs each one once.</summary>
     <Fact>
     Public Sub MenuEntryByCodeIsCreatedOnce()
