@@ -20,7 +20,7 @@ Public Class CLS_RH_CERTIFICACIONES
         Return "RH_Cert_Sist"
     End Function
 
-    Public ReadOnly Property BookName() As String
+    Public Overrides ReadOnly Property BookName() As String
         Get
             Return "RH_Cert_Sist"
         End Get
