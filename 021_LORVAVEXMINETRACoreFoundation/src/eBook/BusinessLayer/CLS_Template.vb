@@ -552,9 +552,10 @@ Namespace eBook.BusinessLayer
                 End If
 
             Catch ex As Exception
-                ' Errors are logged and swallowed. On error, on Nothing input, or when the query
-                ' returns Nothing, the result is Nothing, not an empty array.
+                ' Errors are logged and rethrown. On Nothing input, or when the query returns
+                ' Nothing, the result is Nothing, not an empty array.
                 Console.WriteLine("No se pudo obtener la Lista Simplificada de Plantillas." & ex.TargetSite.Name & " " & ex.Message)
+                Throw
 
             End Try
             Return result
