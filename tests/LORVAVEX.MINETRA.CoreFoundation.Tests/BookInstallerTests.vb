@@ -44,6 +44,17 @@ Public Class BookInstallerTests
         Assert.Equal(Book.Id, New CLS_Book().GetId(Client.BookName))
     End Sub
 
+    ''' <summary>A template installed again under a newer version (1.10 after 1.9) is saved with it.</summary>
+    <Fact>
+    Public Sub ANewerTemplateVersionIsSaved()
+        Dim First As New CLS_Template With {.Description = "Versiones", .Version = "1.9"}
+        First.VerifyTemplateStruct([GLOBAL].CONFIG.SystemConnectionString, False)
+        Dim Newer As New CLS_Template With {.Description = "Versiones", .Version = "1.10"}
+
+        Assert.Equal(First.Id, Newer.VerifyTemplateStruct([GLOBAL].CONFIG.SystemConnectionString, False))
+        Assert.Equal("1.10", New CLS_Template("Versiones").Version)
+    End Sub
+
     ''' <summary>The installer's ribbon element points at the menu option of its caption in its program.</summary>
     <Fact>
     Public Sub TheRibbonElementPointsAtTheMenuOptionOfItsCaption()
