@@ -55,6 +55,20 @@ Public Class BookInstallerTests
         Assert.Equal("1.10", New CLS_Template("Versiones").Version)
     End Sub
 
+    ''' <summary>
+    ''' The project check's book step (CLS_InternalBook_StructVerification) makes the built-in books
+    ''' of positions, procedures and policy fields from their templates.
+    ''' </summary>
+    <Fact>
+    Public Sub TheProjectCheckMakesTheBuiltInBooksFromTheirTemplates()
+        Dim Books As New CLS_Book
+        For Each Book As InternalBooks.IInternalBook In New InternalBooks.IInternalBook() {New InternalBooks.CLS_Position(), New InternalBooks.CLS_ProceduresDbBAL(), New InternalBooks.CLS_PolicyFieldConfigBAL()}
+            Books.VerifyBookStruct(New CLS_BookInfo With {.Name = Book.BookName, .Description = Book.BookDescription},
+                                   New CLS_Template With {.Description = Book.BookDescription, .Version = Book.Version, .Fields = Book.GetTemplateFieldStruct()}, False)
+            Assert.True(Books.ChkifBookExists(Book.BookName), Book.BookName)
+        Next
+    End Sub
+
     ''' <summary>The installer's ribbon element points at the menu option of its caption in its program.</summary>
     <Fact>
     Public Sub TheRibbonElementPointsAtTheMenuOptionOfItsCaption()
