@@ -104,4 +104,38 @@ Public Class DatabaseJobTests
         Assert.Equal(1, Read.HeaderTable.Rows.Count)
         Assert.Equal("601", Read.DetailsTable.Rows.Cast(Of DataRow)().Single()("Regimen"))
     End Sub
+
+    ''' <summary>A book's documents read through a "starts with" filter are those whose field begins with its value.</summary>
+    <Fact>
+    Public Sub StartsWithFilterFindsTheDocumentsThatBeginWithItsValue()
+        Dim Book As New eBook.EntityObjects.CLS_BookInfo With {.Name = "Regimenes", .HeaderTableName = "Regimenes", .DetailTableName = "Regimenes_DET"}
+        Book.Id = New eBOOK.DataLayer.CLS_Conf_Bloq().Insert(Book)
+        Assert.True(New eBOOK.DataLayer.CLS_MAESTRA().CreateBookTablesOnlyFixedFields(Book.Id))
+        Global.LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("ALTER TABLE [Regimenes] ADD [Clave] NVARCHAR(10) NULL", [GLOBAL].CONFIG.SystemConnectionString)
+        For Each Clave As String In {"601", "603", "701"}
+            eBOOK.DataLayer.Functions.InsertinBook("Regimenes", New List(Of Common.DataLayer.CLS_FieldValues) From {New Common.DataLayer.CLS_FieldValues("Clave", Clave)})
+        Next
+
+        Dim Filter As String = CLS_TemplateFilters.GenerateFilterString(New List(Of eBook.BusinessLayer.CLS_TemplateFilters_Detail) From {
+            New eBook.BusinessLayer.CLS_TemplateFilters_Detail With {.FieldName = "Clave", .FieldBookType = "CHAR", .Operator = "STARTWITH", .DefValue = "60", .Concatena = "AND"}})
+        Dim Read As New eBook.BusinessLayer.CLS_BookDataset("Regimenes", Filter)
+        Assert.Equal({"601", "603"}, Read.HeaderTable.Rows.Cast(Of DataRow)().Select(Function(r) r("Clave").ToString()).OrderBy(Function(c) c))
+    End Sub
+
+    ''' <summary>A saved filter whose conditions were all removed keeps none.</summary>
+    <Fact>
+    Public Sub FilterSavedWithoutItsConditionsKeepsNone()
+        Dim Filter As New CLS_TemplateFilters With {.TemplateId = 1, .FilterDescription = "Por clave", .FilterSelection = "([Clave]='601' )",
+            .FilterCollection = New List(Of eBook.BusinessLayer.CLS_TemplateFilters_Detail) From {
+                New eBook.BusinessLayer.CLS_TemplateFilters_Detail With {.FieldName = "Clave", .FieldBookType = "CHAR", .Operator = "=", .DefValue = "601", .Concatena = "AND"}}}
+        Dim Id As Integer = Filter.Save()
+
+        Dim Loaded As New CLS_TemplateFilters(Id)
+        Assert.Single(Loaded.FilterCollection)
+        Loaded.FilterCollection.Clear()
+        Loaded.FilterSelection = String.Empty
+        Loaded.Save()
+
+        Assert.Null(New CLS_TemplateFilters(Id).FilterCollection)
+    End Sub
 End Class
