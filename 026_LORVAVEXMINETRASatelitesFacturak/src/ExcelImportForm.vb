@@ -188,12 +188,12 @@ Public NotInheritable Class ExcelImportForm
                                 DtGrid.Item("NombreReceptor") = Cliente.NombreComercial
                                 ' Val reads leading digits only: "16" gives 16, "1,200.50" gives
                                 ' 1, and empty text gives 0.
-                                DtGrid.Item("TasaIva") = Val(ValidaCampo(Dtr.Item(10)))
-                                DtGrid.Item("TotalIva") = Val(ValidaCampo(Dtr.Item(13)))
-                                DtGrid.Item("Subtotal") = Val(ValidaCampo(Dtr.Item(14)))
+                                DtGrid.Item("TasaIva") = Val(ValidaCampo(Dtr.Item(10).ToString))
+                                DtGrid.Item("TotalIva") = Val(ValidaCampo(Dtr.Item(13).ToString))
+                                DtGrid.Item("Subtotal") = Val(ValidaCampo(Dtr.Item(14).ToString))
                                 DtGrid.Item("Folio") = If(IsDBNull(Dtr.Item(0)), DBNull.Value, ValidaCampo(Dtr.Item(0).ToString))
                                 DtGrid.Item("UUID") = ValidaCampo(Dtr.Item(18).ToString)
-                                DtGrid.Item("Total") = Val(ValidaCampo(Dtr.Item(20)))
+                                DtGrid.Item("Total") = Val(ValidaCampo(Dtr.Item(20).ToString))
                                 ' The row is added before the second customer check. When that
                                 ' check fails, the row stays in the table but generation stays
                                 ' disabled.
