@@ -154,15 +154,15 @@ Public NotInheritable Class ClientImportForm
                             If Not objCli Is Nothing Then
                                 Row = m_Tabla.NewRow
                                 Row("FileName") = Archivo
-                                Row("NumeroCliente") = ValorCadena(RowExel(7))
+                                Row("NumeroCliente") = ValorCadena(RowExel(7).ToString)
                                 Row("Nom_Cliente") = objCli.NombreComercial
                                 ' Val reads only the leading number and gives 0 for text: "1,200"
                                 ' becomes 1 and "abc" becomes 0.
                                 Row("GridColumn6") = Val(ValorCadena(RowExel(10).ToString))
                                 Row("Subtotal") = Val(ValorCadena(RowExel(13).ToString))
                                 Row("GridColumn4") = Val(ValorCadena(RowExel(14).ToString))
-                                Row("FechaCompra") = ValorCadena(RowExel(0))
-                                Row("Tax_ID_Number") = ValorCadena(RowExel(18))
+                                Row("FechaCompra") = If(IsDBNull(RowExel(0)), DBNull.Value, ValorCadena(RowExel(0).ToString))
+                                Row("Tax_ID_Number") = ValorCadena(RowExel(18).ToString)
                                 Row("Total") = Val(ValorCadena(RowExel(20).ToString))
                                 ' The row is added before the second lookup, so a row that fails
                                 ' that check stays in the grid.
