@@ -140,8 +140,9 @@ Public NotInheritable Class InvoiceImportForm
                 Dim files() As String = openFile.FileNames
                 For i As Integer = 0 To files.Length - 1
                     Dim strExpr As String = String.Format("{0} = '{1}'", "Archivo", files(i).Replace("'", "''"))
-                    dtDatos.Select(strExpr)
-                    LeerExcel(files(i))
+                    If dtDatos.Select(strExpr).Length = 0 Then
+                        LeerExcel(files(i))
+                    End If
                 Next
             End If
         Catch ex As Exception
@@ -175,12 +176,12 @@ Public NotInheritable Class InvoiceImportForm
                                 objRow.Item("Cliente") = cliente.NombreComercial
                                 ' Val returns 0 for text that does not start with a number, so a
                                 ' non-numeric branch, currency or amount is stored as 0.
-                                objRow.Item("Sucursal") = Val(ValorTexto(objRowDs.Item(10)))
-                                objRow.Item("Moneda") = Val(ValorTexto(objRowDs.Item(13)))
-                                objRow.Item("Paridad") = Val(ValorTexto(objRowDs.Item(14)))
+                                objRow.Item("Sucursal") = Val(ValorTexto(objRowDs.Item(10).ToString))
+                                objRow.Item("Moneda") = Val(ValorTexto(objRowDs.Item(13).ToString))
+                                objRow.Item("Paridad") = Val(ValorTexto(objRowDs.Item(14).ToString))
                                 objRow.Item("NumeroOrden") = ValorTexto(objRowDs.Item(0))
                                 objRow.Item("OperacionCRM") = ValorTexto(objRowDs.Item(18))
-                                objRow.Item("Importe") = Val(ValorTexto(objRowDs.Item(20)))
+                                objRow.Item("Importe") = Val(ValorTexto(objRowDs.Item(20).ToString))
                                 ' The row is added before the concept check, so a row that fails
                                 ' that check is still shown.
                                 dtDatos.Rows.Add(objRow)
