@@ -172,15 +172,15 @@ Public NotInheritable Class InvoiceImportForm
                             If cliente IsNot Nothing Then
                                 objRow = dtDatos.NewRow
                                 objRow.Item("Archivo") = File
-                                objRow.Item("RFC") = ValorTexto(objRowDs.Item(7))
+                                objRow.Item("RFC") = ValorTexto(objRowDs.Item(7).ToString)
                                 objRow.Item("Cliente") = cliente.NombreComercial
                                 ' Val returns 0 for text that does not start with a number, so a
                                 ' non-numeric branch, currency or amount is stored as 0.
                                 objRow.Item("Sucursal") = Val(ValorTexto(objRowDs.Item(10).ToString))
                                 objRow.Item("Moneda") = Val(ValorTexto(objRowDs.Item(13).ToString))
                                 objRow.Item("Paridad") = Val(ValorTexto(objRowDs.Item(14).ToString))
-                                objRow.Item("NumeroOrden") = ValorTexto(objRowDs.Item(0))
-                                objRow.Item("OperacionCRM") = ValorTexto(objRowDs.Item(18))
+                                objRow.Item("NumeroOrden") = If(IsDBNull(objRowDs.Item(0)), DBNull.Value, ValorTexto(objRowDs.Item(0).ToString))
+                                objRow.Item("OperacionCRM") = ValorTexto(objRowDs.Item(18).ToString)
                                 objRow.Item("Importe") = Val(ValorTexto(objRowDs.Item(20).ToString))
                                 ' The row is added before the concept check, so a row that fails
                                 ' that check is still shown.
