@@ -75,7 +75,7 @@ Public NotInheritable Class ClientImportForm
                     Carpeta = dtTmp.Rows(0).Item("FileName").ToString
                     FacturarRegistros(Carpeta)
                     MessageBox.Show("La carga" & vbCrLf & "Fue Eliminada", "Llave", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    DataGrid.DataSource = Nothing
+                    m_Tabla.Clear()
                     ProcessButton.Enabled = False
                 End If
             End If
