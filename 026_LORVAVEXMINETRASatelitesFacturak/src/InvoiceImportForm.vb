@@ -79,7 +79,7 @@ Public NotInheritable Class InvoiceImportForm
                     Dim myFile = dt.Rows(0).Item("Archivo").ToString
                     Facturar(myFile)
                     MessageBox.Show("Se terminó de facturar", "Facturación Masiva", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    GridControl1.DataSource = Nothing
+                    dtDatos.Clear()
                     LeerBarButtonItem.Enabled = False
                 End If
             End If
