@@ -4,8 +4,8 @@ Imports Books = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 
 ''' <summary>
 ''' eFacturas.exe: a command given on its command line runs behind the sign-in and the product's
-''' expiry check, the expiry check refuses an expired product, and the main window's handlers open
-''' their forms in it.
+''' expiry check, the expiry check refuses an expired product, the main window's handlers open
+''' their forms in it, and the Excel import tells of a workbook it can't read.
 ''' </summary>
 Public Class ProgramTests
 
@@ -141,6 +141,20 @@ Public Class ProgramTests
             Application.DoEvents()
             Assert.Contains("Cargue primero los archivos a importar.", Closer.Texts)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub The_excel_import_tells_of_a_workbook_it_cannot_read_and_closes()
+        Dim Sheet As String = Path.GetTempFileName()
+        File.WriteAllText(Sheet, "no es un libro")
+        Using Window As New ExcelImportForm(), Closer As New DialogCloser()
+            Window.Show()
+            Application.DoEvents()
+            GetType(ExcelImportForm).GetMethod("ImportData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Sheet})
+            Assert.Contains(Closer.Texts, Function(Text) Text.StartsWith("Error al Importar Excel Error al leer datos de fichero excel."))
+            Assert.True(Window.IsDisposed, "the import window stayed open")
+        End Using
+        File.Delete(Sheet)
     End Sub
 
 End Class
