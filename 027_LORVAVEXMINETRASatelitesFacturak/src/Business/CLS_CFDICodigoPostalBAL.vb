@@ -72,7 +72,7 @@ Public Class CLS_CFDICodigoPostalBAL
             m_Catalogo = c_CFDICodigoPostalDAL.GetCatalogo
         End If
         Dim claveFiltro As String = If(ClaveCodigoPostal, String.Empty).Replace("'", "''")
-        Dim rowss() As DataRow = m_Catalogo.Select(String.Format("Clave = '{0}' AND BookName = '{1}'", claveFiltro, "Clave"), String.Empty, DataViewRowState.CurrentRows)
+        Dim rowss() As DataRow = m_Catalogo.Select(String.Format("Clave = '{0}'", claveFiltro), String.Empty, DataViewRowState.CurrentRows)
         If rowss IsNot Nothing AndAlso rowss.Length > 0 Then
             Return True
         End If
