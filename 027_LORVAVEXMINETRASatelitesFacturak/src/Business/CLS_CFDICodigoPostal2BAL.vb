@@ -72,7 +72,7 @@ Public Class CLS_CFDICodigoPostal2BAL
             m_Catalogo = c_CFDICodigoPostal2DAL.GetCatalogo
         End If
         Dim claveFiltro As String = If(ClaveCodigoPostal2, String.Empty).Replace("'", "''")
-        Dim rowss() As DataRow = m_Catalogo.Select(String.Format("Clave = '{0}' AND BookName = '{1}'", claveFiltro, "Clave"), String.Empty, DataViewRowState.CurrentRows)
+        Dim rowss() As DataRow = m_Catalogo.Select(String.Format("Clave = '{0}'", claveFiltro), String.Empty, DataViewRowState.CurrentRows)
         If rowss IsNot Nothing AndAlso rowss.Length > 0 Then
             Return True
         End If
