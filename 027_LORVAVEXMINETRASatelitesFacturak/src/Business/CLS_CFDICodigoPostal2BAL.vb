@@ -217,6 +217,7 @@ Public Class CLS_CFDICodigoPostal2BAL
         If dsExcel IsNot Nothing AndAlso dsExcel.Tables.Count > 0 AndAlso dsExcel.Tables(0) IsNot Nothing AndAlso dsExcel.Tables(0).Rows.Count > 0 Then
             Dim dtImportar As DataTable = dsExcel.Tables(0)
             c_CFDICodigoPostal2DAL.VerifyData(dtImportar)
+            Return True
         End If
 
     End Function
