@@ -223,6 +223,7 @@ Public Class CLS_CFDIFormaPagoBAL
         If objDataSet IsNot Nothing AndAlso objDataSet.Tables.Count > 0 AndAlso objDataSet.Tables(0) IsNot Nothing AndAlso objDataSet.Tables(0).Rows.Count > 0 Then
             dtImportar = objDataSet.Tables(0)
             c_CFDIFormaPagoDAL.VerifyData(dtImportar)
+            Return True
         End If
 
     End Function
