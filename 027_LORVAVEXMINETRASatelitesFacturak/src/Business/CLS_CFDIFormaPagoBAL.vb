@@ -267,6 +267,7 @@ Public Class CLS_CFDIFormaPagoBAL
         For Each serieInfo As CLS_SerieInfo In serieBAL.GetSeries()
 
             Dim bookInfo As CLS_BookInfo = oBook.GetBook(serieInfo.BookId)
+            If bookInfo Is Nothing Then Continue For
 
             Dim ofieldFacturaColumn As New CLS_Template_Fields
 
