@@ -60,6 +60,7 @@ Namespace Business
 
 			For Each oSerieInfo As CLS_SerieInfo In oSerieBal.GetSeries()
 				oLibroInfo = oLibro.GetBook(oSerieInfo.BookId)
+				If oLibroInfo Is Nothing Then Continue For
 				oTemplateField = New CLS_Template_Fields
 				oTipoFactorDAL = New CLS_CFDITipoFactorDAL
 
