@@ -26,7 +26,7 @@ Public Class CLS_CFDIPaisBAL
         ' Matching follows the DataTable's CaseSensitive setting. Select returns an empty array,
         ' not Nothing, when no row matches.
         Dim lrows As DataRow() = m_DataTable.Select(String.Format("ClavePais = '{0}' AND Situacion = '{1}'",
-                                                                    ClavePais,
+                                                                    Replace(ClavePais, "'", "''"),
                                                                     CLS_DBValues.Situacion_Valor))
         Return lrows IsNot Nothing AndAlso lrows.Length > 0
 
