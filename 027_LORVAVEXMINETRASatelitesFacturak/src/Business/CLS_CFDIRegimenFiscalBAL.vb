@@ -25,7 +25,7 @@ Public Class CLS_CFDIRegimenFiscalBAL
         ' Select returns an empty array when nothing matches. Text comparison follows the table's
         ' CaseSensitive setting.
         Dim lrows As DataRow() = m_DataTable.Select(String.Format("ClaveRegimenFiscal = '{0}' AND Situacion = '{1}'",
-                                                                    ClaveRegimenFiscal,
+                                                                    Replace(ClaveRegimenFiscal, "'", "''"),
                                                                     CLS_DBValues.Situacion_Valor))
         Return lrows IsNot Nothing AndAlso lrows.Length > 0
 
