@@ -170,6 +170,7 @@ Public Class CLS_CFDIPatenteAduanalBAL
             result = True
         Catch
         End Try
+        clientDownloader.Dispose()
         If result = False Then
             Procnasa.BusinessLayer.CLS_FileAccess.WriteFile(OpenFileDirectory, My.Resources.CFDIPatenteAduanal)
         End If
