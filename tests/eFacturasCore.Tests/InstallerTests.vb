@@ -47,6 +47,20 @@ Public Class InstallerTests
         Assert.True(Types.Find(Function(t) t.Descripcion = "Retencion").IsRetencion)
         Assert.True(Types.Find(Function(t) t.Descripcion = "Recibos de Pago").Id > 0)
     End Sub
+
+    <Fact>
+    Public Sub TheProductKeysHelpStepPassesASeriesWhoseBookIsGone()
+        ' The CFDI 3.3 update (CLS_CFDIMaster.ActualizarBooksCFDI33) makes the catalogue's book, then links its help to every series' book.
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion().VerifyStruct(New List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure) From {
+            New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIClaveProdServBAL().GetBookStructure("eFacturas")}, Nothing)
+        Dim Series As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Project.ConnectionString}.GetHeaderTableName("__STRUCTURE_EMISOR_FACTURAK3.3_SERIES__")
+        Project.Scalar(String.Format("INSERT INTO [{0}] (Num_Doc, SERIE, BOOKID) VALUES (900, 'ZZ', 99999)", Series))
+        Try
+            Assert.Null(Record.Exception(Sub() Call New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIClaveProdServBAL().GetOrCreateClaveProdServAyudaDET()))
+        Finally
+            Project.Scalar(String.Format("DELETE FROM [{0}] WHERE Num_Doc = 900", Series))
+        End Try
+    End Sub
 End Class
 
 ''' <summary>
