@@ -56,13 +56,15 @@ Namespace Business
 
                     .CondicionesDePago = Comprobante.condicionesDePago
                     .Descuento = CDbl(Comprobante.descuento)
-                    .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
-                    .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
-                    .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
-                    .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
-                    .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
-                    .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
-                    .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                    If Comprobante.Emisor.DomicilioFiscal IsNot Nothing Then
+                        .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
+                        .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
+                        .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
+                        .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
+                        .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
+                        .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
+                        .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                    End If
                     .EmisorRazonSocial = Comprobante.Emisor.nombre
                     .EmisorRFC = Comprobante.Emisor.rfc
                     .InvoiceDate = Comprobante.fecha
@@ -82,13 +84,15 @@ Namespace Business
                         Next
                     End If
 
-                    .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
-                    .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
-                    .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
-                    .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
-                    .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
-                    .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
-                    .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                    If Comprobante.Receptor.Domicilio IsNot Nothing Then
+                        .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
+                        .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
+                        .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
+                        .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
+                        .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
+                        .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
+                        .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                    End If
                     .ReceptorRazonSocial = Comprobante.Receptor.nombre
                     .ReceptorRFC = Comprobante.Receptor.rfc
                     .Serie = Comprobante.serie
@@ -198,13 +202,15 @@ Namespace Business
                 With gComprobanteInfo
                     .CondicionesDePago = Comprobante.condicionesDePago
                     .Descuento = CDbl(Comprobante.descuento)
-                    .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
-                    .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
-                    .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
-                    .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
-                    .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
-                    .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
-                    .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                    If Comprobante.Emisor.DomicilioFiscal IsNot Nothing Then
+                        .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
+                        .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
+                        .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
+                        .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
+                        .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
+                        .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
+                        .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                    End If
                     .EmisorRazonSocial = Comprobante.Emisor.nombre
                     .EmisorRFC = Comprobante.Emisor.rfc
                     .InvoiceDate = Comprobante.fecha
@@ -227,13 +233,15 @@ Namespace Business
                     ' as the stamp date. They are taken as text without further checks.
                     .NoCertificadoSAT = resultDS.Tables(p.a(917050697)).Rows(0)(p.a(917051622)).ToString()
 
-                    .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
-                    .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
-                    .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
-                    .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
-                    .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
-                    .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
-                    .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                    If Comprobante.Receptor.Domicilio IsNot Nothing Then
+                        .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
+                        .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
+                        .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
+                        .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
+                        .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
+                        .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
+                        .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                    End If
                     .ReceptorRazonSocial = Comprobante.Receptor.nombre
                     .ReceptorRFC = Comprobante.Receptor.rfc
                     .SelloCFD = resultDS.Tables(p.a(917050697)).Rows(0)(p.a(917065089)).ToString()
