@@ -2,6 +2,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Imports System.IO
+Imports System.Globalization
 Imports System.Math
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 
@@ -32,7 +33,7 @@ Partial Public Class CLS_IoXMLBAL
 
                 '1.Obtiene la Cantidad
                 blnValid = ds.Tables("Concepto").Columns.Contains("Cantidad")
-                If blnValid.ToString Then o_Concepto.Cantidad = drConceptos("Cantidad").ToString
+                If blnValid.ToString Then o_Concepto.Cantidad = Double.Parse(drConceptos("Cantidad").ToString, CultureInfo.InvariantCulture)
 
                 '2.Obtiene la Descripcion
                 blnValid = ds.Tables("Concepto").Columns.Contains("Descripcion")
@@ -40,7 +41,7 @@ Partial Public Class CLS_IoXMLBAL
 
                 '3.Obtiene el Importe
                 blnValid = ds.Tables("Concepto").Columns.Contains("Importe")
-                If blnValid.ToString Then o_Concepto.Importe = drConceptos("Importe").ToString
+                If blnValid.ToString Then o_Concepto.Importe = Double.Parse(drConceptos("Importe").ToString, CultureInfo.InvariantCulture)
 
                 '4.Obtiene la Unidad
                 blnValid = ds.Tables("Concepto").Columns.Contains("Unidad")
@@ -48,7 +49,7 @@ Partial Public Class CLS_IoXMLBAL
 
                 'Obtiene el valor unitario **GASTOS**
                 blnValid = ds.Tables("Concepto").Columns.Contains("ValorUnitario")
-                If blnValid.ToString Then o_Concepto.valorUnitario = drConceptos("ValorUnitario").ToString
+                If blnValid.ToString Then o_Concepto.valorUnitario = Double.Parse(drConceptos("ValorUnitario").ToString, CultureInfo.InvariantCulture)
 
                 blnValid = ds.Tables("Concepto").Columns.Contains("ClaveProdServ")
                 If blnValid.ToString Then o_Concepto.ClaveProdServ = drConceptos("ClaveProdServ").ToString
@@ -300,7 +301,7 @@ Partial Public Class CLS_IoXMLBAL
 
                     '1.Obtiene la Cantidad
                     blnValid = ds.Tables("Concepto").Columns.Contains("Cantidad")
-                    If blnValid.ToString Then o_concepto.Cantidad = drConceptos("Cantidad").ToString
+                    If blnValid.ToString Then o_concepto.Cantidad = Double.Parse(drConceptos("Cantidad").ToString, CultureInfo.InvariantCulture)
 
                     '2.Obtiene la Descripcion
                     blnValid = ds.Tables("Concepto").Columns.Contains("Descripcion")
@@ -308,7 +309,7 @@ Partial Public Class CLS_IoXMLBAL
 
                     '3.Obtiene el Importe
                     blnValid = ds.Tables("Concepto").Columns.Contains("Importe")
-                    If blnValid.ToString Then o_concepto.Importe = drConceptos("Importe").ToString
+                    If blnValid.ToString Then o_concepto.Importe = Double.Parse(drConceptos("Importe").ToString, CultureInfo.InvariantCulture)
 
                     '4.Obtiene la Unidad
                     blnValid = ds.Tables("Concepto").Columns.Contains("Unidad")
@@ -316,7 +317,7 @@ Partial Public Class CLS_IoXMLBAL
 
                     'Obtiene el valor unitario **GASTOS**
                     blnValid = ds.Tables("Concepto").Columns.Contains("ValorUnitario")
-                    If blnValid.ToString Then o_concepto.valorUnitario = drConceptos("ValorUnitario").ToString
+                    If blnValid.ToString Then o_concepto.valorUnitario = Double.Parse(drConceptos("ValorUnitario").ToString, CultureInfo.InvariantCulture)
 
                     'los datos de impuestos
                     o_concepto.Tras_Base = 0
