@@ -10,6 +10,7 @@ Imports System.Xml.XPath
 Imports System.Xml.Serialization
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Imports System.Linq
+Imports System.Globalization
 
 Namespace Business
 Partial Public Class CLS_IoXMLBAL
@@ -46,7 +47,7 @@ Partial Public Class CLS_IoXMLBAL
                 AddHandler xmlDataSet.Tables.CollectionChanging, AddressOf Tables_CollectionChanging
                 xmlDataSet.ReadXml(xmlReader)
             End Try
-            Comprobante.Serie = CStr(IIf(ComprobanteInfo IsNot Nothing, Comprobante.Serie, String.Empty))
+            Comprobante.Serie = CStr(IIf(Comprobante.Serie IsNot Nothing, Comprobante.Serie, String.Empty))
             If gComprobanteInfo Is Nothing Then
                 gComprobanteInfo = New CLS_gComprobanteInfo()
             End If
@@ -116,9 +117,9 @@ Partial Public Class CLS_IoXMLBAL
                         flag = xmlDataSet.Tables("Concepto").Columns.Contains("cantidad")
                         If flag.ToString() Then
                             ' When the column exists but this row lacks the attribute, the value
-                            ' is DBNull, ToString gives an empty string and CDbl throws. The same
-                            ' holds for importe and valorUnitario.
-                            gComprobanteDetalle.Cantidad = CDbl(drConceptoRow("cantidad").ToString())
+                            ' is DBNull, ToString gives an empty string and Double.Parse throws. The
+                            ' same holds for importe and valorUnitario.
+                            gComprobanteDetalle.Cantidad = Double.Parse(drConceptoRow("cantidad").ToString(), CultureInfo.InvariantCulture)
                         End If
 
                         flag = xmlDataSet.Tables("Concepto").Columns.Contains("descripcion")
@@ -128,7 +129,7 @@ Partial Public Class CLS_IoXMLBAL
 
                         flag = xmlDataSet.Tables("Concepto").Columns.Contains("importe")
                         If flag.ToString() Then
-                            gComprobanteDetalle.Importe = CDbl(drConceptoRow("importe").ToString())
+                            gComprobanteDetalle.Importe = Double.Parse(drConceptoRow("importe").ToString(), CultureInfo.InvariantCulture)
                         End If
 
                         flag = xmlDataSet.Tables("Concepto").Columns.Contains("unidad")
@@ -138,7 +139,7 @@ Partial Public Class CLS_IoXMLBAL
 
                         flag = xmlDataSet.Tables("Concepto").Columns.Contains("valorUnitario")
                         If flag.ToString() Then
-                            gComprobanteDetalle.valorUnitario = CDbl(drConceptoRow("valorUnitario").ToString())
+                            gComprobanteDetalle.valorUnitario = Double.Parse(drConceptoRow("valorUnitario").ToString(), CultureInfo.InvariantCulture)
                         End If
 
                         flag = xmlDataSet.Tables("Concepto").Columns.Contains("ClaveProdServ")
