@@ -466,13 +466,12 @@ Namespace Business
                     Dim Result As New System.Collections.Hashtable
                     ' Splitting on ';' keeps empty entries, such as the one after a trailing ';',
                     ' and they go through the loop like any other UUID. If a UUID is listed twice
-                    ' and fails both times, Result.Add throws a duplicate-key exception, and the
-                    ' outer Catch ends the whole run.
+                    ' and fails both times, the later message replaces the earlier one.
                     Dim listofUuids() As String = ListUUID.Split(";"c)
                     Dim gMaestraBAL As New CLS_gMaestraBAL
                     Dim BitacoraBAL As New CLS_BitacoraBAL
-                    ' One log object is reused for every UUID. The Catch only refills its fields
-                    ' when Evento is empty, so a failure can keep values left by an earlier UUID.
+                    ' Each UUID gets a new log object. The Catch fills its fields only when no
+                    ' step has filled them (Evento is empty).
                     Dim BitacoraInfo As New CLS_BitacoraInfo
                     Dim CfdComprobanteBAL As New BusinessLayer.CLS_ComprobanteBAL
                     Dim CompObj As New CLS_gComprobanteInfo
@@ -482,6 +481,7 @@ Namespace Business
                     Do While xIndex < listofUuids.Length
 
                         Dim uuid As String = listofUuids(xIndex)
+                        BitacoraInfo = New CLS_BitacoraInfo
 
                         Dim kuenta As New CLS_ComprobanteInfo
                         Dim gMaestraInfo As CLS_gMaestraInfo
@@ -557,7 +557,7 @@ Namespace Business
                             End If
                         Catch ex As Exception
                             Transaction.RollBackTransaction()
-                            Result.Add(uuid, ex.Message)
+                            Result(uuid) = ex.Message
                             If BitacoraInfo Is Nothing OrElse String.IsNullOrEmpty(BitacoraInfo.Evento) Then
                                 BitacoraInfo.Evento = "Error al extraer el archivo"
                                 BitacoraInfo.FechaDeEvento = Now.Date
