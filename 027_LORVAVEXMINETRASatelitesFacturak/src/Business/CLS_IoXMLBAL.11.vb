@@ -467,6 +467,7 @@ Partial Public Class CLS_IoXMLBAL
 
                 Dim gMaestraBAL As New CLS_gMaestraBAL()
                 Bitacora = New CLS_BitacoraInfo()
+                sqlTransaction.Dispose()
                 sqlTransaction = New CLS_SqlCommandWithTransaction(GuardataonnectionString)
 
 
@@ -513,8 +514,8 @@ Partial Public Class CLS_IoXMLBAL
                         sqlTransaction.CommitTransaction()
 
                         ' Runs after the commit and outside the transaction. If it throws, the
-                        ' header and details stay saved, no log entry is written and the function
-                        ' returns 0.
+                        ' header and details stay saved, the log entry records the error and the
+                        ' function returns 0.
                         cls_reci.Save3_3Pagos(pago, GuardataObject.ID, GuardataonnectionString, False)
 
                         BitacoraBAL.Save(Bitacora)
@@ -549,6 +550,7 @@ Partial Public Class CLS_IoXMLBAL
                     Bitacora.XML = "Proceso Terminado"
                 End If
                 Bitacora.Message = ex.Message
+                BitacoraBAL.Save(Bitacora)
             Finally
                 sqlTransaction?.Dispose()
             End Try
