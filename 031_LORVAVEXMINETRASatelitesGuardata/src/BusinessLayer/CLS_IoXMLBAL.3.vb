@@ -372,7 +372,7 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Moves the file into OutputDirectory\OutputSubDirectory. When no subdirectory is given,
         ''' it uses a folder named after today's date. The call does nothing if either path is empty
-        ''' or the source file does not exist.
+        ''' or the source file does not exist or already lies there.
         ''' </summary>
         Public Shared Sub Movexml(ByVal fullFileName As String, ByVal OutputDirectory As String, Optional ByVal OutputSubDirectory As String = "")
             Try
@@ -398,7 +398,7 @@ Namespace BusinessLayer
 
                     Dim newFileName As String = Path.Combine(strfolder, strFileName)
 
-                    If File.Exists(fullFileName) Then
+                    If File.Exists(fullFileName) AndAlso Not String.Equals(Path.GetFullPath(fullFileName), Path.GetFullPath(newFileName), StringComparison.OrdinalIgnoreCase) Then
                         ' File.Move fails when the destination exists, so an earlier file with the
                         ' same name is deleted first and replaced.
                         If (File.Exists(newFileName)) Then
