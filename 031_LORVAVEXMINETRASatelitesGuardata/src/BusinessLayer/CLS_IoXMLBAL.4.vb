@@ -95,7 +95,7 @@ Namespace BusinessLayer
         End Function
         ''' <summary>
         ''' Unlike the overload above, this one uses implicit conversions, has no null handling and
-        ''' no grouping fallback. A Nothing lookup result fails on .Id.
+        ''' no grouping fallback. With no grouping found, AgrupacionId keeps its default.
         ''' </summary>
         Public Shared Function CreategMaestraObject(Row As DataRow, ConnectionString As String) As CLS_gMaestraInfo
             Try
@@ -132,7 +132,8 @@ Namespace BusinessLayer
                         .Informacion = "No se ha validado este documento."
                         ' Uses the given connection string, so the grouping comes from that
                         ' database.
-                        .AgrupacionId = AgrupacionesBAL.GetAgrupacionSinClasificar(.Origen, .TipoComprobante).Id
+                        Dim AgrupacionInfo = AgrupacionesBAL.GetAgrupacionSinClasificar(.Origen, .TipoComprobante)
+                        If AgrupacionInfo IsNot Nothing Then .AgrupacionId = AgrupacionInfo.Id
                         .Cancelado = Row("Cancelado")
                     End With
                     Return gMaestraInfo
