@@ -256,13 +256,15 @@ Namespace BusinessLayer
                 With gComprobanteInfo
                     .CondicionesDePago = objComprobante.condicionesDePago
                     .Descuento = Convert.ToDouble(objComprobante.descuento)
-                    .EmisorCalle = objComprobante.Emisor.DomicilioFiscal.calle
-                    .EmisorCodigoPostal = objComprobante.Emisor.DomicilioFiscal.codigoPostal
-                    .EmisorColonia = objComprobante.Emisor.DomicilioFiscal.colonia
-                    .EmisorEstado = objComprobante.Emisor.DomicilioFiscal.estado
-                    .EmisorMunicipio = objComprobante.Emisor.DomicilioFiscal.municipio
-                    .EmisorNoExterior = objComprobante.Emisor.DomicilioFiscal.noExterior
-                    .EmisorPais = objComprobante.Emisor.DomicilioFiscal.pais
+                    If objComprobante.Emisor.DomicilioFiscal IsNot Nothing Then
+                        .EmisorCalle = objComprobante.Emisor.DomicilioFiscal.calle
+                        .EmisorCodigoPostal = objComprobante.Emisor.DomicilioFiscal.codigoPostal
+                        .EmisorColonia = objComprobante.Emisor.DomicilioFiscal.colonia
+                        .EmisorEstado = objComprobante.Emisor.DomicilioFiscal.estado
+                        .EmisorMunicipio = objComprobante.Emisor.DomicilioFiscal.municipio
+                        .EmisorNoExterior = objComprobante.Emisor.DomicilioFiscal.noExterior
+                        .EmisorPais = objComprobante.Emisor.DomicilioFiscal.pais
+                    End If
                     .EmisorRazonSocial = objComprobante.Emisor.nombre
                     .EmisorRFC = objComprobante.Emisor.rfc
                     .InvoiceDate = objComprobante.fecha
@@ -282,13 +284,15 @@ Namespace BusinessLayer
                         Next
                     End If
                     .NoCertificadoSAT = ds.Tables("TimbreFiscalDigital").Rows(0)("noCertificadoSAT").ToString
-                    .ReceptorCalle = objComprobante.Receptor.Domicilio.calle
-                    .ReceptorCodigoPostal = objComprobante.Receptor.Domicilio.codigoPostal
-                    .ReceptorColonia = objComprobante.Receptor.Domicilio.colonia
-                    .ReceptorEstado = objComprobante.Receptor.Domicilio.estado
-                    .ReceptorMunicipio = objComprobante.Receptor.Domicilio.municipio
-                    .ReceptorNoExterior = objComprobante.Receptor.Domicilio.noExterior
-                    .ReceptorPais = objComprobante.Receptor.Domicilio.pais
+                    If objComprobante.Receptor.Domicilio IsNot Nothing Then
+                        .ReceptorCalle = objComprobante.Receptor.Domicilio.calle
+                        .ReceptorCodigoPostal = objComprobante.Receptor.Domicilio.codigoPostal
+                        .ReceptorColonia = objComprobante.Receptor.Domicilio.colonia
+                        .ReceptorEstado = objComprobante.Receptor.Domicilio.estado
+                        .ReceptorMunicipio = objComprobante.Receptor.Domicilio.municipio
+                        .ReceptorNoExterior = objComprobante.Receptor.Domicilio.noExterior
+                        .ReceptorPais = objComprobante.Receptor.Domicilio.pais
+                    End If
                     .ReceptorRazonSocial = objComprobante.Receptor.nombre
                     .ReceptorRFC = objComprobante.Receptor.rfc
 
