@@ -63,13 +63,15 @@ Partial Public Class CLS_IoXMLBAL
                 .Descuento = Convert.ToDouble(Comprobante.descuento)
 
                 'Informacion del Emisor
-                .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
-                .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
-                .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
-                .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
-                .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
-                .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
-                .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                If Comprobante.Emisor.DomicilioFiscal IsNot Nothing Then
+                    .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
+                    .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
+                    .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
+                    .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
+                    .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
+                    .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
+                    .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                End If
                 .EmisorRazonSocial = Comprobante.Emisor.nombre
                 .EmisorRFC = Comprobante.Emisor.rfc
 
@@ -90,13 +92,15 @@ Partial Public Class CLS_IoXMLBAL
                 End If
 
                 'Informacion del Receptor
-                .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
-                .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
-                .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
-                .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
-                .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
-                .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
-                .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                If Comprobante.Receptor.Domicilio IsNot Nothing Then
+                    .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
+                    .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
+                    .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
+                    .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
+                    .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
+                    .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
+                    .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                End If
                 .ReceptorRazonSocial = Comprobante.Receptor.nombre
                 .ReceptorRFC = Comprobante.Receptor.rfc
 
@@ -199,13 +203,15 @@ Partial Public Class CLS_IoXMLBAL
                 .Descuento = Convert.ToDouble(Comprobante.descuento)
 
                 'Informacion del Emisor
-                .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
-                .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
-                .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
-                .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
-                .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
-                .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
-                .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                If Comprobante.Emisor.DomicilioFiscal IsNot Nothing Then
+                    .EmisorCalle = Comprobante.Emisor.DomicilioFiscal.calle
+                    .EmisorCodigoPostal = Comprobante.Emisor.DomicilioFiscal.codigoPostal
+                    .EmisorColonia = Comprobante.Emisor.DomicilioFiscal.colonia
+                    .EmisorEstado = Comprobante.Emisor.DomicilioFiscal.estado
+                    .EmisorMunicipio = Comprobante.Emisor.DomicilioFiscal.municipio
+                    .EmisorNoExterior = Comprobante.Emisor.DomicilioFiscal.noExterior
+                    .EmisorPais = Comprobante.Emisor.DomicilioFiscal.pais
+                End If
                 .EmisorRazonSocial = Comprobante.Emisor.nombre
                 .EmisorRFC = Comprobante.Emisor.rfc
 
@@ -230,13 +236,15 @@ Partial Public Class CLS_IoXMLBAL
                 .NoCertificadoSAT = dsComprobante.Tables("TimbreFiscalDigital").Rows(0).Item("noCertificadoSAT").ToString
 
                 'Informacion del Receptor
-                .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
-                .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
-                .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
-                .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
-                .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
-                .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
-                .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                If Comprobante.Receptor.Domicilio IsNot Nothing Then
+                    .ReceptorCalle = Comprobante.Receptor.Domicilio.calle
+                    .ReceptorCodigoPostal = Comprobante.Receptor.Domicilio.codigoPostal
+                    .ReceptorColonia = Comprobante.Receptor.Domicilio.colonia
+                    .ReceptorEstado = Comprobante.Receptor.Domicilio.estado
+                    .ReceptorMunicipio = Comprobante.Receptor.Domicilio.municipio
+                    .ReceptorNoExterior = Comprobante.Receptor.Domicilio.noExterior
+                    .ReceptorPais = Comprobante.Receptor.Domicilio.pais
+                End If
                 .ReceptorRazonSocial = Comprobante.Receptor.nombre
                 .ReceptorRFC = Comprobante.Receptor.rfc
 
