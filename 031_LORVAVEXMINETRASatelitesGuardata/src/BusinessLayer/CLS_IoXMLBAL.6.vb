@@ -1,5 +1,6 @@
 Imports System.Data
 Imports System.IO
+Imports System.Globalization
 Imports System.Collections.Generic
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 
@@ -30,11 +31,11 @@ Namespace BusinessLayer
                         ' back to Boolean here. An absent attribute leaves the property at its
                         ' default.
                         If (ds.Tables("Concepto").Columns.Contains("noIdentificacion").ToString) Then objRow.NoIdentificacion = dr("noIdentificacion").ToString
-                        If (ds.Tables("Concepto").Columns.Contains("cantidad").ToString) Then objRow.Cantidad = dr("cantidad").ToString
+                        If (ds.Tables("Concepto").Columns.Contains("cantidad").ToString) Then objRow.Cantidad = Double.Parse(dr("cantidad").ToString, CultureInfo.InvariantCulture)
                         If (ds.Tables("Concepto").Columns.Contains("descripcion").ToString) Then objRow.Descripcion = dr("descripcion").ToString
-                        If (ds.Tables("Concepto").Columns.Contains("importe").ToString) Then objRow.Importe = dr("importe").ToString
+                        If (ds.Tables("Concepto").Columns.Contains("importe").ToString) Then objRow.Importe = Double.Parse(dr("importe").ToString, CultureInfo.InvariantCulture)
                         If (ds.Tables("Concepto").Columns.Contains("unidad").ToString) Then objRow.Unidad = dr("unidad").ToString
-                        If (ds.Tables("Concepto").Columns.Contains("valorUnitario").ToString) Then objRow.valorUnitario = dr("valorUnitario").ToString
+                        If (ds.Tables("Concepto").Columns.Contains("valorUnitario").ToString) Then objRow.valorUnitario = Double.Parse(dr("valorUnitario").ToString, CultureInfo.InvariantCulture)
                         If (ds.Tables("Concepto").Columns.Contains("ClaveProdServ").ToString) Then objRow.ClaveProdServ = dr("ClaveProdServ").ToString
                         If (ds.Tables("Concepto").Columns.Contains("ClaveUnidad").ToString) Then objRow.ClaveUnidad = dr("ClaveUnidad").ToString
 
@@ -307,11 +308,11 @@ Namespace BusinessLayer
                     For Each dr As Data.DataRow In ds.Tables("Concepto").Rows
                         Dim objRow As New CLS_gComprobanteDetalleInfo
                         If (ds.Tables("Concepto").Columns.Contains("noIdentificacion").ToString) Then objRow.NoIdentificacion = dr("noIdentificacion").ToString
-                        If (ds.Tables("Concepto").Columns.Contains("cantidad").ToString) Then objRow.Cantidad = dr("cantidad").ToString
+                        If (ds.Tables("Concepto").Columns.Contains("cantidad").ToString) Then objRow.Cantidad = Double.Parse(dr("cantidad").ToString, CultureInfo.InvariantCulture)
                         If (ds.Tables("Concepto").Columns.Contains("descripcion").ToString) Then objRow.Descripcion = dr("descripcion").ToString
-                        If (ds.Tables("Concepto").Columns.Contains("importe").ToString) Then objRow.Importe = dr("importe").ToString
+                        If (ds.Tables("Concepto").Columns.Contains("importe").ToString) Then objRow.Importe = Double.Parse(dr("importe").ToString, CultureInfo.InvariantCulture)
                         If (ds.Tables("Concepto").Columns.Contains("unidad").ToString) Then objRow.Unidad = dr("unidad").ToString
-                        If (ds.Tables("Concepto").Columns.Contains("valorUnitario").ToString) Then objRow.valorUnitario = dr("valorUnitario").ToString
+                        If (ds.Tables("Concepto").Columns.Contains("valorUnitario").ToString) Then objRow.valorUnitario = Double.Parse(dr("valorUnitario").ToString, CultureInfo.InvariantCulture)
 
                         ' All tax fields are reset to zero or empty, so records from this path
                         ' never carry per-line tax values.
