@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Globalization
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv2_2
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.EntityObjects.cfdv3_2
@@ -115,19 +116,19 @@ Partial Public Class CLS_IoXMLBAL
                         gDetalleComprobante.NoIdentificacion = item("noIdentificacion").ToString
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("cantidad").ToString Then
-                        gDetalleComprobante.Cantidad = item("cantidad").ToString
+                        gDetalleComprobante.Cantidad = Double.Parse(item("cantidad").ToString, CultureInfo.InvariantCulture)
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("descripcion").ToString Then
                         gDetalleComprobante.Descripcion = item("descripcion").ToString
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("importe").ToString Then
-                        gDetalleComprobante.Importe = item("importe").ToString
+                        gDetalleComprobante.Importe = Double.Parse(item("importe").ToString, CultureInfo.InvariantCulture)
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("unidad").ToString Then
                         gDetalleComprobante.Unidad = item("unidad").ToString
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("valorUnitario").ToString Then
-                        gDetalleComprobante.valorUnitario = item("valorUnitario").ToString
+                        gDetalleComprobante.valorUnitario = Double.Parse(item("valorUnitario").ToString, CultureInfo.InvariantCulture)
                     End If
 
                     ' The per-line transfer and withholding fields get neutral values: zero
@@ -266,19 +267,19 @@ Partial Public Class CLS_IoXMLBAL
                         gDetalleComprobante.NoIdentificacion = item("noIdentificacion").ToString
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("cantidad").ToString Then
-                        gDetalleComprobante.Cantidad = item("cantidad").ToString
+                        gDetalleComprobante.Cantidad = Double.Parse(item("cantidad").ToString, CultureInfo.InvariantCulture)
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("descripcion").ToString Then
                         gDetalleComprobante.Descripcion = item("descripcion").ToString
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("importe").ToString Then
-                        gDetalleComprobante.Importe = item("importe").ToString
+                        gDetalleComprobante.Importe = Double.Parse(item("importe").ToString, CultureInfo.InvariantCulture)
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("unidad").ToString Then
                         gDetalleComprobante.Unidad = item("unidad").ToString
                     End If
                     If dsComprobante.Tables("Concepto").Columns.Contains("valorUnitario").ToString Then
-                        gDetalleComprobante.valorUnitario = item("valorUnitario").ToString
+                        gDetalleComprobante.valorUnitario = Double.Parse(item("valorUnitario").ToString, CultureInfo.InvariantCulture)
                     End If
                     gComprobanteDetalle.Add(gDetalleComprobante)
                 Next
