@@ -1,5 +1,6 @@
 Imports System
 Imports System.IO
+Imports System.Globalization
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Xml
@@ -59,9 +60,8 @@ Namespace BusinessLayer
                     _dsPrincipal.ReadXml(reader)
                 End Try
 
-                ' ComprobanteInfo was created above and is never Nothing here, so this always
-                ' keeps the existing Serie.
-                Comprobante.Serie = IIf(Not ComprobanteInfo Is Nothing, Comprobante.Serie, String.Empty)
+                ' A file without a Serie gets an empty one.
+                Comprobante.Serie = IIf(Not Comprobante.Serie Is Nothing, Comprobante.Serie, String.Empty)
 
                 If gComprobanteInfo Is Nothing Then gComprobanteInfo = New CLS_gComprobanteInfo()
                 With gComprobanteInfo
@@ -132,19 +132,19 @@ Namespace BusinessLayer
                                 item.NoIdentificacion = drConcepto.Item("noIdentificacion").ToString
                             End If
                             If _dsPrincipal.Tables("Concepto").Columns.Contains("cantidad").ToString Then
-                                item.Cantidad = drConcepto.Item("cantidad").ToString
+                                item.Cantidad = Double.Parse(drConcepto.Item("cantidad").ToString, CultureInfo.InvariantCulture)
                             End If
                             If _dsPrincipal.Tables("Concepto").Columns.Contains("descripcion").ToString Then
                                 item.Descripcion = drConcepto.Item("descripcion").ToString
                             End If
                             If _dsPrincipal.Tables("Concepto").Columns.Contains("importe").ToString Then
-                                item.Importe = drConcepto.Item("importe").ToString
+                                item.Importe = Double.Parse(drConcepto.Item("importe").ToString, CultureInfo.InvariantCulture)
                             End If
                             If _dsPrincipal.Tables("Concepto").Columns.Contains("unidad").ToString Then
                                 item.Unidad = drConcepto.Item("unidad").ToString
                             End If
                             If _dsPrincipal.Tables("Concepto").Columns.Contains("valorUnitario").ToString Then
-                                item.valorUnitario = drConcepto.Item("valorUnitario").ToString
+                                item.valorUnitario = Double.Parse(drConcepto.Item("valorUnitario").ToString, CultureInfo.InvariantCulture)
                             End If
                             If _dsPrincipal.Tables("Concepto").Columns.Contains("ClaveProdServ").ToString Then
                                 item.ClaveProdServ = drConcepto.Item("ClaveProdServ").ToString
