@@ -359,18 +359,21 @@ Namespace BusinessLayer
         End Function
         ''' <summary>
         ''' The XML is saved to a file in the current directory, named from Rnd(), because the
-        ''' overload used below reads from a path. The file is deleted after that overload returns.
+        ''' overload used below reads from a path. The file is deleted whether that overload returns
+        ''' or throws.
         ''' </summary>
         Public Shared Function CreategComprobanteObject(ByVal Id As Integer, ByVal xml As String) As CLS_gComprobanteInfo
             Dim xmldoc As New XmlDocument()
             xmldoc.LoadXml(xml)
             Dim strpathfile As String = Path.Combine(System.IO.Directory.GetCurrentDirectory, $"{Rnd()}.xml")
             xmldoc.Save(strpathfile)
-            Dim gComprobanteInfo As CLS_gComprobanteInfo = CreategComprobanteObject(strpathfile, Id)
-            If File.Exists(strpathfile) Then
-                File.Delete(strpathfile)
-            End If
-            Return gComprobanteInfo
+            Try
+                Return CreategComprobanteObject(strpathfile, Id)
+            Finally
+                If File.Exists(strpathfile) Then
+                    File.Delete(strpathfile)
+                End If
+            End Try
         End Function
         ''' <summary>
         ''' Builds a one-line placeholder invoice from master data, with Descuento and Iva forced to
