@@ -178,8 +178,8 @@ Namespace BusinessLayer
                                     If String.IsNullOrEmpty(uuidXml) Then
                                         errEmptyUUID += 1
                                     Else
-                                        If sbUUIDS.Contains("UUID") Then
-
+                                        If sbUUIDS.Contains("'" & uuidXml.Replace("'", "''") & "'") Then
+                                            errEmptyUUID += 1
                                         Else
                                             drRow = dtLstUuid.NewRow
                                             drRow("File") = FileInfoXml.FullName
