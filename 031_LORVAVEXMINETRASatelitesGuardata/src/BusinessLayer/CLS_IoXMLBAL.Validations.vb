@@ -163,7 +163,11 @@ Namespace BusinessLayer
                                         Continue For
                                     End If
 
-                                    If strUUIDs.Contains("UUID") Then Continue For
+                                    ' A UUID already taken in this import is counted in errorCont too.
+                                    If strUUIDs.Contains("'" & Funciones.sqlEscape(uuidFile) & "'") Then
+                                        errorCont += 1
+                                        Continue For
+                                    End If
 
                                     Dim drStatus As DataRow = dtStatus.NewRow()
                                     drStatus("File") = fileInfo.FullName
