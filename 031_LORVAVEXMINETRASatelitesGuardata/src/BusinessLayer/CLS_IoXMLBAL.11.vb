@@ -270,8 +270,8 @@ Namespace BusinessLayer
             Dim dALgMaestra As New CLS_gMaestraBAL
             Dim gMaestra As CLS_gMaestraInfo
             gMaestra = CreategMaestraObject(Row)
-            gMaestra.ID = Row("num_doc")
             If (gMaestra IsNot Nothing) Then
+                gMaestra.ID = Row("num_doc")
                 Dim Vigente As Boolean = True
                 Dim _canceladaNodeTrigger As Boolean = False
                 Dim contCanceladas As Integer = 0, contVigentes As Integer = 0, contNoValida As Integer = 0
@@ -364,6 +364,7 @@ Namespace BusinessLayer
                     Dim clsgRetencionesBAL As New CLS_gRetencionesBAL
                     For Each uuid In VectorUUID
                         Dim ComprobanteInfo As New CLS_ComprobanteInfo
+                        bitacoraInfo = New CLS_BitacoraInfo
                         ' Each uuid gets its own transaction, so a failure rolls back only that
                         ' invoice.
                         Dim sqlTrans As New CLS_SqlCommandWithTransaction(ConnectionString)
@@ -548,16 +549,15 @@ Namespace BusinessLayer
 
                         Catch ex As Exception
                             sqlTrans.RollBackTransaction()
-                            ' Hashtable.Add throws on a repeated key. If the same uuid fails
-                            ' twice, that exception reaches the outer handler and the whole call
-                            ' returns Nothing.
-                            FacturasRowError.Add(uuid, ex.Message)
+                            ' If the same uuid fails twice, the later message replaces the
+                            ' earlier one.
+                            FacturasRowError(uuid) = ex.Message
                             bitacoraInfo.Message = ex.Message
                         Finally
                             sqlTrans.Dispose()
                             ' One log entry is saved for each uuid, whether it succeeded or
-                            ' failed. bitacoraInfo is declared outside the loop, so it only holds
-                            ' this uuid's data once FillBitacoraObject has run for it.
+                            ' failed. Each uuid starts a new bitacoraInfo, which holds its data
+                            ' once FillBitacoraObject has run for it.
                             bitBal.Save(bitacoraInfo)
                         End Try
                     Next
