@@ -598,6 +598,7 @@ Namespace BusinessLayer
                     Dim ClsMaestraBal2 As New CLS_gMaestraBAL
 
                     bitacoraInfo = New CLS_BitacoraInfo
+                    sqlTrans.Dispose()
                     sqlTrans = New CLS_SqlCommandWithTransaction(GuardataonnectionString)
                     If Not String.IsNullOrEmpty(UUID) Then
                         RowPagos = ClsBalCfdi.GetCFDXMLByPagos(Num_Doc, UUID)
@@ -664,6 +665,7 @@ Namespace BusinessLayer
                         bitacoraInfo.XML = "0"
                     End If
                     bitacoraInfo.Message = ex.Message
+                    bitBal.Save(bitacoraInfo)
                 Finally
                     If sqlTrans IsNot Nothing Then
                         sqlTrans.Dispose()
