@@ -38,6 +38,7 @@ Partial Public Class CLS_IoXMLBAL
                 Dim MontoTotalRelacion As Double = 0
                 Dim gMaestraBAL As New CLS_gMaestraBAL
                 BitacoraInfo = New CLS_BitacoraInfo
+                Transaction.Dispose()
                 Transaction = New CLS_SqlCommandWithTransaction(GuardataonnectionString)
                 ' An empty or Nothing UUID does nothing, writes no log entry and returns 0.
                 If String.IsNullOrEmpty(UUID) = False Then
@@ -84,6 +85,7 @@ Partial Public Class CLS_IoXMLBAL
                     BitacoraInfo.XML = "0"
                 End If
                 BitacoraInfo.Message = ex.Message
+                BitacoraBAL.Save(BitacoraInfo)
             Finally
                 If Transaction IsNot Nothing Then
                     Transaction.Dispose()
@@ -225,7 +227,7 @@ Partial Public Class CLS_IoXMLBAL
                     End If
 
                     Try
-                        File.Decrypt(files)
+                        File.Delete(files)
                     Catch ep As Exception
 
                     End Try
