@@ -390,6 +390,7 @@ Partial Public Class CLS_IoXMLBAL
                 For Each UUID As String In UUIDs
 
                     Dim ComprobanteInfo As New CLS_ComprobanteInfo
+                    BitacoraInfo = New CLS_BitacoraInfo
                     ' Each UUID gets its own transaction, so a failure rolls back only that item
                     ' and the loop continues.
                     Dim Transaction As New CLS_SqlCommandWithTransaction(ConnectionString)
@@ -457,9 +458,8 @@ Partial Public Class CLS_IoXMLBAL
                     Catch ex As Exception
                         Transaction.RollBackTransaction()
                         ' ItemNotTransfer is keyed by UUID, so if the same UUID appears twice in
-                        ' the list and fails both times, Hashtable.Add throws; the outer Catch
-                        ' then stops the whole run.
-                        ItemNotTransfer.Add(UUID, ex.Message)
+                        ' the list and fails both times, the later message replaces the earlier.
+                        ItemNotTransfer(UUID) = ex.Message
                         If BitacoraInfo Is Nothing OrElse String.IsNullOrEmpty(BitacoraInfo.Evento) Then
                             BitacoraInfo.Evento = "Envío a Guardata"
                             BitacoraInfo.FechaDeEvento = Now.Date
@@ -474,9 +474,8 @@ Partial Public Class CLS_IoXMLBAL
                         End If
                         BitacoraInfo.Message = ex.Message
                     Finally
-                        ' The log entry is saved for every UUID, including failures. BitacoraInfo
-                        ' carries over from the previous UUID, so a failure before it is refilled
-                        ' keeps that entry's fields and only replaces Message.
+                        ' The log entry is saved for every UUID, including failures. Each UUID
+                        ' starts a new BitacoraInfo, which the Catch fills when no step has.
                         BitacoraBAL.Save(BitacoraInfo)
                         If Transaction IsNot Nothing Then
                             Transaction.Dispose()
