@@ -103,3 +103,33 @@ Public Class GuardataSupplierSubsetsTests
         Assert.Equal(Products.Id, New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AdditionalComponentsBAL.eProductSupplier().GetOrCreateDefaultSubset().Id)
     End Sub
 End Class
+
+''' <summary>
+''' Facturak's XML import (CLS_IoXMLBAL, whose Guardata interface fills Guardata's books): its check of a
+''' file before the import reads it.
+''' </summary>
+Public Class GuardataXmlImportTests
+    Implements IClassFixture(Of GuardataProject)
+
+    Public Sub New(ByVal Project As GuardataProject)
+    End Sub
+
+    ''' <summary>A valid invoice whose issuer's name holds an apostrophe passes the check and is read as written.</summary>
+    <Fact>
+    Public Sub AnInvoiceWithAnApostropheInANameIsValid()
+        Dim Xml As String = Path.Combine(Path.GetTempPath(), "efc_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(Xml, "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""3.3"" Fecha=""2018-03-01T10:00:00"" SubTotal=""100.00"" Total=""116.00"" TipoDeComprobante=""I"">" &
+            "<cfdi:Emisor Rfc=""AAA010101AAA"" Nombre=""Comercializadora D'Angelo""/><cfdi:Receptor Rfc=""XAXX010101000"" UsoCFDI=""G03""/>" &
+            "<cfdi:Conceptos><cfdi:Concepto ClaveProdServ=""01010101"" Cantidad=""1"" ClaveUnidad=""H87"" Descripcion=""Producto"" ValorUnitario=""100.00"" Importe=""100.00""/></cfdi:Conceptos>" &
+            "<cfdi:Complemento><tfd:TimbreFiscalDigital Version=""1.1"" UUID=""6F1A2B3C-0000-4000-8000-000000000003"" FechaTimbrado=""2018-03-01T10:05:00"" SelloCFD=""A"" NoCertificadoSAT=""20001000000300022323"" SelloSAT=""B""/></cfdi:Complemento>" &
+            "</cfdi:Comprobante>")
+        Try
+            Dim IoXml As New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_IoXMLBAL
+            Assert.True(IoXml.IsValid(Xml))
+            Assert.Equal("Comercializadora D'Angelo", IoXml.ActualDataSet.Tables("Emisor").Rows(0)("Nombre").ToString())
+        Finally
+            File.Delete(Xml)
+        End Try
+    End Sub
+End Class
