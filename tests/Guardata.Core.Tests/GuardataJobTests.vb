@@ -3,6 +3,7 @@ Imports LORVAVEX.EVRERA.DataAccess
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
+Imports Cfdi32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2
 Imports Cfdi33 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3
 
 ''' <summary>
@@ -103,6 +104,27 @@ Public Class GuardataJobTests
         Try
             Dim Master = New CLS_IoXMLBAL().CreategComprobanteObject3_3(Nothing, Cfdi33.Comprobante.LoadFromFile(Xml), Xml)
             Assert.Equal(168.0, Master.Iva)
+        Finally
+            File.Delete(Xml)
+        End Try
+    End Sub
+
+    ''' <summary>The import's record of a 3.2 invoice that gives neither the issuer's fiscal address nor the receiver's address (both optional).</summary>
+    <Fact>
+    Public Sub A32InvoiceWithoutAddressesIsRead()
+        Dim Xml As String = Path.Combine(Path.GetTempPath(), "gdc_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(Xml, "<?xml version=""1.0"" encoding=""UTF-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" version=""3.2"" fecha=""2016-03-01T10:00:00"" subTotal=""100.00"" total=""116.00"" tipoDeComprobante=""ingreso"">" &
+            "<cfdi:Emisor rfc=""AAA010101AAA"" nombre=""Empresa de pruebas""/><cfdi:Receptor rfc=""XAXX010101000""/>" &
+            "<cfdi:Conceptos><cfdi:Concepto cantidad=""2"" unidad=""Pieza"" descripcion=""Producto"" valorUnitario=""50.00"" importe=""100.00""/></cfdi:Conceptos>" &
+            "<cfdi:Impuestos totalImpuestosTrasladados=""16.00""><cfdi:Traslados><cfdi:Traslado impuesto=""IVA"" tasa=""16.00"" importe=""16.00""/></cfdi:Traslados></cfdi:Impuestos>" &
+            "<cfdi:Complemento><tfd:TimbreFiscalDigital version=""1.0"" UUID=""6F1A2B3C-0000-4000-8000-000000000002"" FechaTimbrado=""2016-03-01T10:05:00"" selloCFD=""A"" noCertificadoSAT=""20001000000300022323"" selloSAT=""B""/></cfdi:Complemento>" &
+            "</cfdi:Comprobante>")
+        Try
+            Dim Record = CLS_IoXMLBAL.CreategComprobanteObject(Nothing, Cfdi32.Comprobante.LoadFromFile(Xml), Xml)
+            Assert.Equal("6F1A2B3C-0000-4000-8000-000000000002", Record.UUID)
+            Assert.Equal(16.0, Record.Iva)
+            Assert.Single(Record.Detalle)
         Finally
             File.Delete(Xml)
         End Try
