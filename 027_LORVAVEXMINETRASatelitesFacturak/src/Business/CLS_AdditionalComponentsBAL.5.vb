@@ -18,22 +18,24 @@ Partial Public Class CLS_AdditionalComponentsBAL
             If Not BookDataSet Is Nothing Then
                 If Not BookDataSet.HeaderTable Is Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                     If Not xmlProductSupplier Is Nothing AndAlso Not xmlProductSupplier.HeaderTable Is Nothing AndAlso xmlProductSupplier.HeaderTable.Rows.Count > 0 Then
-                        ' The row is built from the target table, so every column in the XML
-                        ' header table must also exist there or the assignment throws. Only the
-                        ' first XML row is copied.
-                        Dim dr As DataRow = BookDataSet.HeaderTable.NewRow()
-                        For Each col As DataColumn In xmlProductSupplier.HeaderTable.Columns
-                            dr(col.ColumnName) = xmlProductSupplier.HeaderTable.Rows(0)(col.ColumnName)
-                        Next
+                        ' Each row is built from the target table, so every column in the XML
+                        ' header table must also exist there or the assignment throws. Every XML
+                        ' row is copied.
+                        For Each xmlRow As DataRow In xmlProductSupplier.HeaderTable.Rows
+                            Dim dr As DataRow = BookDataSet.HeaderTable.NewRow()
+                            For Each col As DataColumn In xmlProductSupplier.HeaderTable.Columns
+                                dr(col.ColumnName) = xmlRow(col.ColumnName)
+                            Next
 
-                        Dim rows() As DataRow
-                        ' The fiscal code is escaped by doubling single quotes, so a code such as
-                        ' O'Neil becomes 'O''Neil' and cannot break the DataTable.Select filter. A
-                        ' match means the supplier is already listed, and the new row is dropped.
-                        rows = BookDataSet.HeaderTable.Select(Me.Fields.SupplierFiscalCode + "='" + dr(Me.Fields.SupplierFiscalCode).ToString().Replace("'", "''") + "'")
-                        If rows Is Nothing OrElse rows.Count < 1 Then
-                            BookDataSet.HeaderTable.Rows.Add(dr)
-                        End If
+                            Dim rows() As DataRow
+                            ' The product and fiscal codes are escaped by doubling single quotes, so
+                            ' O'Neil becomes 'O''Neil' and cannot break the DataTable.Select filter. A
+                            ' match means the supplier's product is already listed, and the row is dropped.
+                            rows = BookDataSet.HeaderTable.Select(Me.Fields.SupplierCode + "='" + dr(Me.Fields.SupplierCode).ToString().Replace("'", "''") + "' AND " + Me.Fields.SupplierFiscalCode + "='" + dr(Me.Fields.SupplierFiscalCode).ToString().Replace("'", "''") + "'")
+                            If rows Is Nothing OrElse rows.Count < 1 Then
+                                BookDataSet.HeaderTable.Rows.Add(dr)
+                            End If
+                        Next
 
                     End If
                 Else
