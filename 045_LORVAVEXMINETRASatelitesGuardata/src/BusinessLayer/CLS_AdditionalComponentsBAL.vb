@@ -396,22 +396,24 @@ Namespace BusinessLayer
                                 Dim oNewClientTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eClient", "1 > 2", Nothing, Me.ConnectionString)
                                 Dim oNewClientRow As DataRow = oNewClientTable.HeaderTable.NewRow()
 
-                                ' The 3.2 receiver carries an address (Domicilio), which is copied
-                                ' field by field. NombreComercial takes the same value as
-                                ' RazonSocial.
-                                oNewClientRow("Referencia") = oComprobante32.Receptor.Domicilio.referencia
+                                ' The 3.2 receiver's address (Domicilio), which that version leaves
+                                ' optional, is copied field by field when present. NombreComercial
+                                ' takes the same value as RazonSocial.
                                 oNewClientRow("RFC") = oComprobante32.Receptor.rfc
                                 oNewClientRow("RazonSocial") = oComprobante32.Receptor.nombre
                                 oNewClientRow("NombreComercial") = oComprobante32.Receptor.nombre
-                                oNewClientRow("Calle") = oComprobante32.Receptor.Domicilio.calle
-                                oNewClientRow("NoExterior") = oComprobante32.Receptor.Domicilio.noExterior
-                                oNewClientRow("NoInterior") = oComprobante32.Receptor.Domicilio.noInterior
-                                oNewClientRow("Colonia") = oComprobante32.Receptor.Domicilio.colonia
-                                oNewClientRow("Localidad") = oComprobante32.Receptor.Domicilio.localidad
-                                oNewClientRow("Municipio") = oComprobante32.Receptor.Domicilio.municipio
-                                oNewClientRow("Estado") = oComprobante32.Receptor.Domicilio.estado
-                                oNewClientRow("Pais") = oComprobante32.Receptor.Domicilio.pais
-                                oNewClientRow("CodigoPostal") = oComprobante32.Receptor.Domicilio.codigoPostal
+                                If Not oComprobante32.Receptor.Domicilio Is Nothing Then
+                                    oNewClientRow("Referencia") = oComprobante32.Receptor.Domicilio.referencia
+                                    oNewClientRow("Calle") = oComprobante32.Receptor.Domicilio.calle
+                                    oNewClientRow("NoExterior") = oComprobante32.Receptor.Domicilio.noExterior
+                                    oNewClientRow("NoInterior") = oComprobante32.Receptor.Domicilio.noInterior
+                                    oNewClientRow("Colonia") = oComprobante32.Receptor.Domicilio.colonia
+                                    oNewClientRow("Localidad") = oComprobante32.Receptor.Domicilio.localidad
+                                    oNewClientRow("Municipio") = oComprobante32.Receptor.Domicilio.municipio
+                                    oNewClientRow("Estado") = oComprobante32.Receptor.Domicilio.estado
+                                    oNewClientRow("Pais") = oComprobante32.Receptor.Domicilio.pais
+                                    oNewClientRow("CodigoPostal") = oComprobante32.Receptor.Domicilio.codigoPostal
+                                End If
                                 oNewClientTable.HeaderTable.Rows.Add(oNewClientRow)
 
                                 Return oNewClientTable
@@ -509,19 +511,21 @@ Namespace BusinessLayer
                                 Dim oNewClientTable As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eClient", "1 > 2")
                                 Dim oNewClientRow As DataRow = oNewClientTable.HeaderTable.NewRow()
 
-                                oNewClientRow("Referencia") = oComprobante32.Receptor.Domicilio.referencia
                                 oNewClientRow("RFC") = oComprobante32.Receptor.rfc
                                 oNewClientRow("RazonSocial") = oComprobante32.Receptor.nombre
                                 oNewClientRow("NombreComercial") = oComprobante32.Receptor.nombre
-                                oNewClientRow("Calle") = oComprobante32.Receptor.Domicilio.calle
-                                oNewClientRow("NoExterior") = oComprobante32.Receptor.Domicilio.noExterior
-                                oNewClientRow("NoInterior") = oComprobante32.Receptor.Domicilio.noInterior
-                                oNewClientRow("Colonia") = oComprobante32.Receptor.Domicilio.colonia
-                                oNewClientRow("Localidad") = oComprobante32.Receptor.Domicilio.localidad
-                                oNewClientRow("Municipio") = oComprobante32.Receptor.Domicilio.municipio
-                                oNewClientRow("Estado") = oComprobante32.Receptor.Domicilio.estado
-                                oNewClientRow("Pais") = oComprobante32.Receptor.Domicilio.pais
-                                oNewClientRow("CodigoPostal") = oComprobante32.Receptor.Domicilio.codigoPostal
+                                If Not oComprobante32.Receptor.Domicilio Is Nothing Then
+                                    oNewClientRow("Referencia") = oComprobante32.Receptor.Domicilio.referencia
+                                    oNewClientRow("Calle") = oComprobante32.Receptor.Domicilio.calle
+                                    oNewClientRow("NoExterior") = oComprobante32.Receptor.Domicilio.noExterior
+                                    oNewClientRow("NoInterior") = oComprobante32.Receptor.Domicilio.noInterior
+                                    oNewClientRow("Colonia") = oComprobante32.Receptor.Domicilio.colonia
+                                    oNewClientRow("Localidad") = oComprobante32.Receptor.Domicilio.localidad
+                                    oNewClientRow("Municipio") = oComprobante32.Receptor.Domicilio.municipio
+                                    oNewClientRow("Estado") = oComprobante32.Receptor.Domicilio.estado
+                                    oNewClientRow("Pais") = oComprobante32.Receptor.Domicilio.pais
+                                    oNewClientRow("CodigoPostal") = oComprobante32.Receptor.Domicilio.codigoPostal
+                                End If
                                 oNewClientTable.HeaderTable.Rows.Add(oNewClientRow)
 
                                 Return oNewClientTable
