@@ -1683,11 +1683,11 @@ Namespace BusinessLayer
 
                             For Each Concepto In oComprobante32.Conceptos
 
-                                Concepto.noIdentificacion = LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.noIdentificacion)
+                                Dim EscapedId As String = LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.noIdentificacion)
 
                                 ' A concept with no identification is filed under the code "Sin
                                 ' clasificar".
-                                Dim IdProducto As String = If(String.IsNullOrEmpty(Concepto.noIdentificacion), "Sin clasificar", Concepto.noIdentificacion)
+                                Dim IdProducto As String = If(String.IsNullOrEmpty(EscapedId), "Sin clasificar", EscapedId)
 
                                 ' List.Contains is case-sensitive, so "A1" and "a1" are both sent
                                 ' to FindByCodes.
@@ -1714,7 +1714,7 @@ Namespace BusinessLayer
                                     ' This check keeps one invoice from adding the same code
                                     ' twice. DataTable.Select compares strings without regard to
                                     ' case by default.
-                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & Concepto.noIdentificacion & "'")
+                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & IdProducto & "'")
 
                                     If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
                                         Dim oNewProductRow As DataRow = oNewProductTable.HeaderTable.NewRow()
@@ -1754,9 +1754,9 @@ Namespace BusinessLayer
 
                             For Each Concepto In oComprobante33.Conceptos
 
-                                Concepto.NoIdentificacion = LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.NoIdentificacion)
+                                Dim EscapedId As String = LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.NoIdentificacion)
 
-                                Dim IdProducto As String = If(String.IsNullOrEmpty(Concepto.NoIdentificacion), "Sin clasificar", Concepto.NoIdentificacion)
+                                Dim IdProducto As String = If(String.IsNullOrEmpty(EscapedId), "Sin clasificar", EscapedId)
 
                                 If Not lstClavesProductoServicioSAT.Contains(IdProducto) Then
 
@@ -1776,7 +1776,7 @@ Namespace BusinessLayer
 
                                 ' The same case-insensitive catalogue match as in the 3.2 branch.
                                 If Not lstProductosCatalogo.Exists(Function(x) x.Code.ToUpper = IdProducto.ToUpper) Then
-                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & Concepto.NoIdentificacion & "'")
+                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & IdProducto & "'")
 
                                     If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
                                         ' In version 3.3, concepts whose ClaveProdServ equals
@@ -1845,7 +1845,7 @@ Namespace BusinessLayer
 
                                 If lstProductosCatalogo Is Nothing OrElse lstProductosCatalogo.Count <= 0 Then
 
-                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & Concepto.noIdentificacion & "'")
+                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & IdProducto & "'")
 
                                     If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
                                         Dim oNewProductRow As DataRow = oNewProductTable.HeaderTable.NewRow()
@@ -1893,7 +1893,7 @@ Namespace BusinessLayer
 
                                 If lstProductosCatalogo Is Nothing OrElse lstProductosCatalogo.Count <= 0 Then
 
-                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & Concepto.NoIdentificacion & "'")
+                                    Dim foundRows() As DataRow = oNewProductTable.HeaderTable.Select("Clave = '" & IdProducto & "'")
 
                                     If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
                                         Dim oNewProductRow As DataRow = oNewProductTable.HeaderTable.NewRow()
@@ -1956,20 +1956,20 @@ Namespace BusinessLayer
                 If Not BookDataSet Is Nothing AndAlso Not BookDataSet.HeaderTable Is Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                     'Si el dataset obtenido tiene renglones, se crea uno nuevo usando las columnas de el nuevo dataset
                     If Not oDataSet Is Nothing AndAlso Not oDataSet.HeaderTable Is Nothing AndAlso oDataSet.HeaderTable.Rows.Count > 0 Then
-                        Dim oNewRow As DataRow = BookDataSet.HeaderTable.NewRow()
+                        For Each oRow As DataRow In oDataSet.HeaderTable.Rows
+                            Dim oNewRow As DataRow = BookDataSet.HeaderTable.NewRow()
 
-                        For Each oColumn As DataColumn In oDataSet.HeaderTable.Columns
-                            ' Only the first row of oDataSet is copied into BookDataSet. Any
-                            ' further product rows read from the same XML are not merged by this
-                            ' method.
-                            oNewRow(oColumn.ColumnName) = oDataSet.HeaderTable.Rows(0).Item(oColumn.ColumnName)
+                            For Each oColumn As DataColumn In oDataSet.HeaderTable.Columns
+                                ' Every row of oDataSet is copied into BookDataSet, column by column.
+                                oNewRow(oColumn.ColumnName) = oRow.Item(oColumn.ColumnName)
+                            Next
+
+                            ' Products in the gathered set are kept unique by Clave.
+                            Dim oFoundRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + oNewRow("Clave") + "'")
+                            If oFoundRows Is Nothing OrElse oFoundRows.Count < 1 Then
+                                BookDataSet.HeaderTable.Rows.Add(oNewRow)
+                            End If
                         Next
-
-                        ' Products in the gathered set are kept unique by Clave.
-                        Dim oFoundRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + oNewRow("Clave") + "'")
-                        If oFoundRows Is Nothing OrElse oFoundRows.Count < 1 Then
-                            BookDataSet.HeaderTable.Rows.Add(oNewRow)
-                        End If
                     End If
                 Else
                     BookDataSet = oDataSet
@@ -2370,21 +2370,21 @@ Namespace BusinessLayer
                 If Not BookDataSet Is Nothing AndAlso Not BookDataSet.HeaderTable Is Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                     'Si el dataset obtenido tiene renglones, se crea uno nuevo usando las columnas de el nuevo dataset
                     If Not oDataSet Is Nothing AndAlso Not oDataSet.HeaderTable Is Nothing AndAlso oDataSet.HeaderTable.Rows.Count > 0 Then
-                        Dim oNewRow As DataRow = BookDataSet.HeaderTable.NewRow()
+                        For Each oRow As DataRow In oDataSet.HeaderTable.Rows
+                            Dim oNewRow As DataRow = BookDataSet.HeaderTable.NewRow()
 
-                        For Each oColumn As DataColumn In oDataSet.HeaderTable.Columns
-                            ' Only the first row of oDataSet is copied. Further supplier products
-                            ' read from the same XML are not merged into BookDataSet by this
-                            ' method.
-                            oNewRow(oColumn.ColumnName) = oDataSet.HeaderTable.Rows(0).Item(oColumn.ColumnName)
+                            For Each oColumn As DataColumn In oDataSet.HeaderTable.Columns
+                                ' Every supplier product read from the XML is copied, column by column.
+                                oNewRow(oColumn.ColumnName) = oRow.Item(oColumn.ColumnName)
+                            Next
+
+                            ' Supplier products in the gathered set are kept unique by Clave alone,
+                            ' even across files from different suppliers.
+                            Dim oFoundRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + oNewRow("Clave") + "'")
+                            If oFoundRows Is Nothing OrElse oFoundRows.Count < 1 Then
+                                BookDataSet.HeaderTable.Rows.Add(oNewRow)
+                            End If
                         Next
-
-                        ' Supplier products in the gathered set are kept unique by Clave alone,
-                        ' even across files from different suppliers.
-                        Dim oFoundRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + oNewRow("Clave") + "'")
-                        If oFoundRows Is Nothing OrElse oFoundRows.Count < 1 Then
-                            BookDataSet.HeaderTable.Rows.Add(oNewRow)
-                        End If
                     End If
                 Else
                     BookDataSet = oDataSet
@@ -2869,20 +2869,21 @@ Namespace BusinessLayer
                 If Not BookDataSet Is Nothing AndAlso Not BookDataSet.HeaderTable Is Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                     'Si el dataset obtenido tiene renglones, se crea uno nuevo usando las columnas de el nuevo dataset
                     If Not oDataSet Is Nothing AndAlso Not oDataSet.HeaderTable Is Nothing AndAlso oDataSet.HeaderTable.Rows.Count > 0 Then
-                        Dim oNewRow As DataRow = BookDataSet.HeaderTable.NewRow()
+                        For Each oRow As DataRow In oDataSet.HeaderTable.Rows
+                            Dim oNewRow As DataRow = BookDataSet.HeaderTable.NewRow()
 
-                        For Each oColumn As DataColumn In oDataSet.HeaderTable.Columns
-                            ' Only the first row of oDataSet is copied. Further payroll items read
-                            ' from the same XML are not merged into BookDataSet by this method.
-                            oNewRow(oColumn.ColumnName) = oDataSet.HeaderTable.Rows(0).Item(oColumn.ColumnName)
+                            For Each oColumn As DataColumn In oDataSet.HeaderTable.Columns
+                                ' Every payroll item read from the XML is copied, column by column.
+                                oNewRow(oColumn.ColumnName) = oRow.Item(oColumn.ColumnName)
+                            Next
+
+                            ' Payroll items in the gathered set are kept unique by Clave only,
+                            ' whatever their type letter.
+                            Dim oFoundRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + oNewRow("Clave") + "'")
+                            If oFoundRows Is Nothing OrElse oFoundRows.Count < 1 Then
+                                BookDataSet.HeaderTable.Rows.Add(oNewRow)
+                            End If
                         Next
-
-                        ' Payroll items in the gathered set are kept unique by Clave only,
-                        ' whatever their type letter.
-                        Dim oFoundRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + oNewRow("Clave") + "'")
-                        If oFoundRows Is Nothing OrElse oFoundRows.Count < 1 Then
-                            BookDataSet.HeaderTable.Rows.Add(oNewRow)
-                        End If
                     End If
                 Else
                     BookDataSet = oDataSet
