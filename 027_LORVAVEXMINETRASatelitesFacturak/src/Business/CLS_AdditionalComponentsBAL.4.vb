@@ -191,11 +191,11 @@ Namespace Business
                 Dim ComprobanteInfo As New CLS_ComprobanteInfo
                 ComprobanteInfo.CFDXML = CLS_ImportCFDBAL.ReadTextFile(XmlPath, Nothing)
                 Select Case True
-                    ' Select Case True takes the first case that holds. Any text containing
-                    ' "cfdi:Comprobante" matches here, so such files are loaded with the 3.2
-                    ' classes. InStr gives a position or 0, and Or of two positions stays nonzero
-                    ' when either tag is found, e.g. 40 Or 0 = 40.
-                    Case (InStr(1, ComprobanteInfo.CFDXML, "cfdi:Comprobante", CompareMethod.Binary) Or InStr(1, ComprobanteInfo.CFDXML, "cfd:Comprobante", CompareMethod.Binary)) <> 0
+                    ' Select Case True takes the first case that holds. A text containing
+                    ' "cfdi:Comprobante" without a 3.3 version attribute matches here and is loaded
+                    ' with the 3.2 classes. InStr gives a position or 0, and Or of two positions
+                    ' stays nonzero when either tag is found, e.g. 40 Or 0 = 40.
+                    Case (InStr(1, ComprobanteInfo.CFDXML, "cfdi:Comprobante", CompareMethod.Binary) Or InStr(1, ComprobanteInfo.CFDXML, "cfd:Comprobante", CompareMethod.Binary)) <> 0 AndAlso InStr(1, ComprobanteInfo.CFDXML, "Version=""3.3""", CompareMethod.Binary) = 0 AndAlso InStr(1, ComprobanteInfo.CFDXML, "Version='3.3'", CompareMethod.Binary) = 0
                         Try
                             ' An empty path skips this branch, and the function ends by returning
                             ' Nothing.
@@ -254,9 +254,8 @@ Namespace Business
                             ' original exception type and stack trace are not kept.
                             Throw New Exception(ex.Message)
                         End Try
-                    ' This case is reached only when the text has "cfdv3_3:Comprobante" but
-                    ' neither "cfdi:Comprobante" nor "cfd:Comprobante", because the case above
-                    ' already takes every file with "cfdi:Comprobante".
+                    ' This case takes the 3.3 files that the case above leaves, and a text with
+                    ' "cfdv3_3:Comprobante".
                     Case (InStr(1, ComprobanteInfo.CFDXML, "cfdi:Comprobante", CompareMethod.Binary) Or InStr(1, ComprobanteInfo.CFDXML, "cfdv3_3:Comprobante", CompareMethod.Binary)) <> 0
                         Try
                             If Not String.IsNullOrEmpty(XmlPath) Then
@@ -312,7 +311,7 @@ Namespace Business
                 Dim ComprobanteInfo As New CLS_ComprobanteInfo
                 ComprobanteInfo.CFDXML = CLS_ImportCFDBAL.ReadTextFile(XmlPath, Nothing)
                 Select Case True
-                    Case (InStr(1, ComprobanteInfo.CFDXML, "cfdi:Comprobante", CompareMethod.Binary) Or InStr(1, ComprobanteInfo.CFDXML, "cfd:Comprobante", CompareMethod.Binary)) <> 0
+                    Case (InStr(1, ComprobanteInfo.CFDXML, "cfdi:Comprobante", CompareMethod.Binary) Or InStr(1, ComprobanteInfo.CFDXML, "cfd:Comprobante", CompareMethod.Binary)) <> 0 AndAlso InStr(1, ComprobanteInfo.CFDXML, "Version=""3.3""", CompareMethod.Binary) = 0 AndAlso InStr(1, ComprobanteInfo.CFDXML, "Version='3.3'", CompareMethod.Binary) = 0
                         Try
                             If Not String.IsNullOrEmpty(XmlPath) Then
                                 Dim ComprobanteXML As cfdv3_2.Comprobante = cfdv3_2.Comprobante.LoadFromFile(XmlPath)
@@ -353,8 +352,7 @@ Namespace Business
                         Catch ex As Exception
                             Throw New Exception(ex.Message)
                         End Try
-                    ' As in the overload above, this case is reached only for text with
-                    ' "cfdv3_3:Comprobante" and neither of the tags checked first.
+                    ' As in the overload above, this case takes the 3.3 files.
                     Case (InStr(1, ComprobanteInfo.CFDXML, "cfdi:Comprobante", CompareMethod.Binary) Or InStr(1, ComprobanteInfo.CFDXML, "cfdv3_3:Comprobante", CompareMethod.Binary)) <> 0
                         Try
                             If Not String.IsNullOrEmpty(XmlPath) Then
