@@ -394,7 +394,6 @@ Partial Public Class CLS_AdditionalComponentsBAL
 
                             With dr
 
-                                .Item("EAddress") = cliente.Receptor.Domicilio.referencia
                                 ' The receiver's RFC goes into the Eliminado column. This matches
                                 ' the view layout, where Eliminado is the first field and is
                                 ' read-only.
@@ -402,16 +401,20 @@ Partial Public Class CLS_AdditionalComponentsBAL
                                 .Item("Nombre") = cliente.Receptor.nombre
                                 .Item("BPFirstJnlNam") = cliente.Receptor.nombre
 
-                                .Item("Street") = cliente.Receptor.Domicilio.calle
-                                .Item("StreetNo") = cliente.Receptor.Domicilio.noExterior
-                                .Item("Notes") = cliente.Receptor.Domicilio.noInterior
-                                .Item("Block") = cliente.Receptor.Domicilio.colonia
-                                .Item("City") = cliente.Receptor.Domicilio.localidad
+                                ' The address is optional in 3.2 and is copied only when present.
+                                If cliente.Receptor.Domicilio IsNot Nothing Then
+                                    .Item("EAddress") = cliente.Receptor.Domicilio.referencia
+                                    .Item("Street") = cliente.Receptor.Domicilio.calle
+                                    .Item("StreetNo") = cliente.Receptor.Domicilio.noExterior
+                                    .Item("Notes") = cliente.Receptor.Domicilio.noInterior
+                                    .Item("Block") = cliente.Receptor.Domicilio.colonia
+                                    .Item("City") = cliente.Receptor.Domicilio.localidad
 
-                                .Item("County") = cliente.Receptor.Domicilio.municipio
-                                .Item("State") = cliente.Receptor.Domicilio.estado
-                                .Item("Country") = cliente.Receptor.Domicilio.pais
-                                .Item("ZipCode") = cliente.Receptor.Domicilio.codigoPostal
+                                    .Item("County") = cliente.Receptor.Domicilio.municipio
+                                    .Item("State") = cliente.Receptor.Domicilio.estado
+                                    .Item("Country") = cliente.Receptor.Domicilio.pais
+                                    .Item("ZipCode") = cliente.Receptor.Domicilio.codigoPostal
+                                End If
                             End With
                             comprobanteBookDataSet.HeaderTable.Rows.Add(dr)
                             Return comprobanteBookDataSet
