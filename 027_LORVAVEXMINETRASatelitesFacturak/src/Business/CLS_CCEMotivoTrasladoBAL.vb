@@ -215,6 +215,7 @@ Namespace Business
                 copyOK = True
             Catch
             End Try
+            wUp.Dispose()
             If Not copyOK Then
                 ' Si no hay conexión a la la red, se copia el archivo de los recursos
                 CLS_FileAccess.WriteFile(fileName, My.Resources.cce_motivotraslado)
