@@ -158,6 +158,7 @@ Namespace Business
                 _downloaded = True
             Catch
             End Try
+            _wc.Dispose()
 
             'Si no existe el catalogo se crea uno
             If Not _downloaded Then
