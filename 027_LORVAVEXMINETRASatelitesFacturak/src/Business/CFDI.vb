@@ -134,8 +134,9 @@ Namespace Business
             If Info IsNot Nothing AndAlso Info.Tables.Count > 0 AndAlso Info.Tables(0) IsNot Nothing AndAlso Info.Tables(0).Rows.Count > 0 Then
                 Dim dt As DataTable = Info.Tables(0)
                 m_MetodoPagoDAL.VerifyData(dt)
+                Return True
             End If
-
+            Return False
         End Function
 
         ''' <summary>
@@ -357,8 +358,9 @@ Namespace Business
             If Info IsNot Nothing AndAlso Info.Tables.Count > 0 AndAlso Info.Tables(0) IsNot Nothing AndAlso Info.Tables(0).Rows.Count > 0 Then
                 Dim dt As DataTable = Info.Tables(0)
                 m_MonedaDAL.VerifyData(dt)
+                Return True
             End If
-
+            Return False
         End Function
 
         ''' <summary>
@@ -607,8 +609,9 @@ Namespace Business
             If Info IsNot Nothing AndAlso Info.Tables.Count > 0 AndAlso Info.Tables(0) IsNot Nothing AndAlso Info.Tables(0).Rows.Count > 0 Then
                 Dim dt As DataTable = Info.Tables(0)
                 m_CFDINumPedimentoAduana.VerifyData(dt)
+                Return True
             End If
-
+            Return False
         End Function
 
         ''' <summary>
