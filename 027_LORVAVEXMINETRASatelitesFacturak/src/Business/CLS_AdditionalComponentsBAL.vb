@@ -369,10 +369,9 @@ Partial Public Class CLS_AdditionalComponentsBAL
 
             Dim xmlFile As String = comprobanteBAL.CFDXML
 
-            ' Or on the two InStr positions is nonzero when either string occurs anywhere in the
-            ' file text, not only in the version attribute. The 2.2/3.2 branch is tested first, so
-            ' it wins whenever both patterns appear.
-            If (InStr(1, xmlFile, "2.2") Or InStr(1, xmlFile, "3.2")) <> 0 Then
+            ' Or on the two InStr positions is nonzero when either 2.2/3.2 version attribute occurs
+            ' in the file text. Any other text with "3.3" or "4.0" goes to the second branch.
+            If (InStr(1, xmlFile, "version=""2.2""") Or InStr(1, xmlFile, "version=""3.2""")) <> 0 Then
 
                 Try
                     If Not String.IsNullOrEmpty(XmlPath) Then
