@@ -50,7 +50,8 @@ End Class
 
 ''' <summary>
 ''' Guardata's XML import of a supplier's invoice (CLS_AdditionalComponentsBAL.FillAdditionalBooks,
-''' origin ProveedoresMod19): its concepts become products of that supplier in the products-per-supplier book.
+''' origin ProveedoresMod19): its concepts become products of that supplier in the products-per-supplier book;
+''' gathered for a later save (the overload with the books' datasets), each supplier comes once with all its new products.
 ''' </summary>
 Public Class GuardataSupplierProductsTests
     Implements IClassFixture(Of GuardataProject)
@@ -77,6 +78,31 @@ Public Class GuardataSupplierProductsTests
         Assert.Single(Products)
         Assert.Equal("Tornillo", Products(0).Name)
         Assert.Equal("Proveedora del Norte", Products(0).RazonSocialProveedor)
+    End Sub
+
+    <Fact>
+    Public Sub TwoInvoicesOfOneSupplierAreGatheredWithAllTheirNewProducts()
+        Dim Clients, Suppliers, Workers, Products, SupplierProducts, WorkerProducts As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
+        ' The installer's step that gives the book its product columns (CLS_Guardata).
+        Call New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_ProductSupplier With {.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString}.AltergProductSupplier()
+        For Each Concepts As String In {"<cfdi:Concepto ClaveProdServ=""31161700"" NoIdentificacion=""TUE-8"" Cantidad=""1"" ClaveUnidad=""H87"" Unidad=""Pieza"" Descripcion=""Tuerca"" ValorUnitario=""3.00"" Importe=""3.00""/>" &
+                                        "<cfdi:Concepto ClaveProdServ=""31161800"" NoIdentificacion=""RON-4"" Cantidad=""1"" ClaveUnidad=""H87"" Unidad=""Pieza"" Descripcion=""Rondana"" ValorUnitario=""1.00"" Importe=""1.00""/>",
+                                        "<cfdi:Concepto ClaveProdServ=""31161600"" NoIdentificacion=""CLA-2"" Cantidad=""1"" ClaveUnidad=""H87"" Unidad=""Pieza"" Descripcion=""Clavo"" ValorUnitario=""2.00"" Importe=""2.00""/>" &
+                                        "<cfdi:Concepto ClaveProdServ=""31161700"" NoIdentificacion=""TUE-8"" Cantidad=""1"" ClaveUnidad=""H87"" Unidad=""Pieza"" Descripcion=""Tuerca"" ValorUnitario=""3.00"" Importe=""3.00""/>"}
+            Dim Xml As String = Path.Combine(Path.GetTempPath(), "efc_" & Guid.NewGuid().ToString("N") & ".xml")
+            File.WriteAllText(Xml, "<?xml version=""1.0"" encoding=""UTF-8""?>" &
+                "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" Version=""3.3"" Fecha=""2018-03-01T10:00:00"" SubTotal=""5.00"" Moneda=""MXN"" Total=""5.00"" TipoDeComprobante=""I"" LugarExpedicion=""64000"">" &
+                "<cfdi:Emisor Rfc=""PRO020202EF3"" Nombre=""Ferretera del Sur"" RegimenFiscal=""601""/><cfdi:Receptor Rfc=""REC010101CD2"" Nombre=""Receptora"" UsoCFDI=""G01""/>" &
+                "<cfdi:Conceptos>" & Concepts & "</cfdi:Conceptos></cfdi:Comprobante>")
+            Try
+                Call New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AdditionalComponentsBAL().FillAdditionalBooks("ProveedoresMod19", Xml, Clients, Suppliers, Workers, Products, SupplierProducts, WorkerProducts)
+            Finally
+                File.Delete(Xml)
+            End Try
+        Next
+
+        Assert.Equal("PRO020202EF3", Assert.Single(Suppliers.HeaderTable.Rows.Cast(Of DataRow)())("RFC"))
+        Assert.Equal({"CLA-2", "RON-4", "TUE-8"}, SupplierProducts.HeaderTable.Rows.Cast(Of DataRow)().Select(Function(Row) CStr(Row("Clave"))).OrderBy(Function(Code) Code))
     End Sub
 End Class
 
