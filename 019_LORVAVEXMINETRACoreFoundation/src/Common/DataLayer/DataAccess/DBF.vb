@@ -78,9 +78,7 @@ Public Class DBF
         Dim DT As DataTable = Nothing
         Try
             ' Counts the rows of the whole query used as a derived table. For example, "SELECT a
-            ' FROM t WHERE x=1" becomes "SELECT COUNT(*) FROM (SELECT a FROM t WHERE x=1)". A query
-            ' the provider cannot count this way makes the whole call fail before the data query
-            ' runs.
+            ' FROM t WHERE x=1" becomes "SELECT COUNT(*) FROM (SELECT a FROM t WHERE x=1)".
             Dim sql As String = "SELECT COUNT(*) FROM (" + Query + ")"
             ' A failure of this count aborts the load, and the data query never runs.
             Dim Length As Integer = ExecuteScalar(Connection, sql)
