@@ -158,7 +158,7 @@ Public Class MSAccess
 
             Try
 
-                ' Same FROM-based count as in the dBASE helper. A query without FROM fails here
+                ' Counts from the first "FROM" (any case) onward. A query without FROM fails here
                 ' and is ignored by the catch below.
                 Dim sql As String = String.Format("SELECT COUNT(*) {0}", Mid(Query, InStr(Query.ToUpper, "FROM")))
                 Dim Length As Integer = ExecuteScalar(Connection, sql)
