@@ -67,13 +67,11 @@ Public Class CLS_DashboardReal
                                     ' logged even if showing fails.
                                     z.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.dashboards, String.Format(StringTable.a(-680726225), f.DashboardInfo.Name))
                                     f.ShowDialog()
-                                    ' A form shown with ShowDialog is not disposed on close, so it is
-                                    ' disposed here.
-                                    f.Dispose()
-                                    f = Nothing
                                 End If
                             Finally
-                                If f IsNot Nothing Then f.Dispose()
+                                ' A form shown with ShowDialog is not disposed on close, so it is
+                                ' disposed here, whether or not it was shown.
+                                f.Dispose()
                             End Try
                         End If
                     Else
