@@ -71,10 +71,9 @@ Public Class CLS_Project
         Dim steps As Integer = 14
         ' Step makes this method resumable. A block runs only while Step is at or below its
         ' number, and AventarDeTranscurre raises Step after each block finishes. A call that
-        ' throws leaves Step at the step that failed, so the next call continues from that step.
-        ' For example, a throw in step 7 leaves Step at 7, and the retry starts at step
-        ' 7. After all 14 steps Step is 15, and it is reset here to 1 so that a later call runs
-        ' everything again.
+        ' throws leaves Step at the step that failed, so the next call continues from that step
+        ' (a throw in step 7 leaves Step at 7). After all 14 steps Step is 15, and it is reset
+        ' here to 1 so that a later call runs everything again.
         If [Step] > steps Then [Step] = 1
 
         Dim paso As Integer = 1
