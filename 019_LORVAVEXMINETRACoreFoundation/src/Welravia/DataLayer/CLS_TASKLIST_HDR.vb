@@ -72,13 +72,12 @@ Namespace Welravia.DataLayer
                 If Not TaskListInfo Is Nothing Then
                     With TaskListInfo
                         Dim Id As Integer = SqlHelper.ExecuteScalar(String.Format("UPDATE FWK_TaskList SET Code = '{0}', Name = '{1}', Description = '{2}', EnabledStatus = {3}, " _
-                                                                                  + "CurrentStep = {5}, IsSilenceMode = {6} " _
-                                                                                  + "WHERE Id = {7}; SELECT @@ROWCOUNT;",
+                                                                                  + "CurrentStep = {4}, IsSilenceMode = {5} " _
+                                                                                  + "WHERE Id = {6}; SELECT @@ROWCOUNT;",
                                                                                   PROCNASA.Funciones.sqlEscape(.Code),
                                                                                   PROCNASA.Funciones.sqlEscape(.Name),
                                                                                   PROCNASA.Funciones.sqlEscape(.Description),
                                                                                   IIf(.EnabledStatus, 1, 0),
-                                                                                  PROCNASA.Funciones.sqlEscape(.CreationUser),
                                                                                   .CurrentStep,
                                                                                   IIf(.IsSilenceMode, 1, 0),
                                                                                   .Id),
