@@ -101,8 +101,7 @@ Namespace eBOOK.DataLayer
             Dim s As String = String.Empty
             Try
                 Dim sbUpdate As New System.Text.StringBuilder
-                ' Here LogDate is sent as ISO 8601 text, the same format used by the insert
-                ' script.
+                ' LogDate is sent as ISO 8601 text, the same format used by the insert script.
                 sbUpdate.Append(String.Format("Update Bitacora set {0} = '{1}'", "LogDate", Bitacora.LogDate.ToString("yyyy-MM-dd'T'HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)))
                 sbUpdate.Append(String.Format(", {0} = '{1}'", "Message", PROCNASA.Funciones.sqlEscape(Bitacora.Message)))
                 sbUpdate.Append(String.Format(", {0} = '{1}'", "LogType", Bitacora.LogType))
