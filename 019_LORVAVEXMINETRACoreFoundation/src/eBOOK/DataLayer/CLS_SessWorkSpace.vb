@@ -37,8 +37,7 @@ Public Class CLS_SessWorkSpace
                     .Aditional_Info1 = mydatarow("ADITIONAL_INFO1").ToString().Trim()
                     .Aditional_Info2 = mydatarow("ADITIONAL_INFO2").ToString().Trim()
                     .Aditional_Info3 = mydatarow("ADITIONAL_INFO3").ToString().Trim()
-                    ' The three stored parts are joined back into one value, which is then
-                    ' trimmed.
+                    ' The three stored parts are joined back into one value, which is then trimmed.
                     .Chain = (mydatarow("CHAIN").ToString() & mydatarow("CHAIN1").ToString() & mydatarow("CHAIN2").ToString()).Trim()
                     .Filter_Selection = mydatarow("FILTER_SELECTION").ToString().Trim()
                     If Not IsDBNull(mydatarow("ID")) Then
