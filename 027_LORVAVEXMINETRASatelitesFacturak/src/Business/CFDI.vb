@@ -587,8 +587,7 @@ Namespace Business
 
         ''' <summary>
         ''' This check loads from the download, not from an embedded resource, and ignores a failed
-        ''' download. Only a workbook whose first sheet has rows reaches
-        ''' the DAL.
+        ''' download. Only a workbook whose first sheet has rows reaches the DAL.
         ''' </summary>
         Public Function VerifyData() As Boolean
 
