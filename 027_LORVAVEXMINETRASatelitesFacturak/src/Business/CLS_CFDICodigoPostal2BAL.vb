@@ -205,14 +205,8 @@ Public Class CLS_CFDICodigoPostal2BAL
 #End Region
 
     Public Function VerifyData() As Boolean
-        Dim strFilename As String = Path.Combine(Environment.CurrentDirectory, "CFDICodigoPostal2.xlsx")
-
         Dim dsExcel As New DataSet
         dsExcel.Tables.Add(GetData().Copy())
-
-        If File.Exists(strFilename) Then
-            File.Delete(strFilename)
-        End If
 
         If dsExcel IsNot Nothing AndAlso dsExcel.Tables.Count > 0 AndAlso dsExcel.Tables(0) IsNot Nothing AndAlso dsExcel.Tables(0).Rows.Count > 0 Then
             Dim dtImportar As DataTable = dsExcel.Tables(0)
