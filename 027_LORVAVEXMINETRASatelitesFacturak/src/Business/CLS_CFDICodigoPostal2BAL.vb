@@ -227,7 +227,6 @@ Public Class CLS_CFDICodigoPostal2BAL
             WebClient.DownloadFile(New Uri(strFileURL1), strFilenameCodigoPostal2)
         Catch ex As Exception
             Throw New Exception(String.Format("Error al descargar el catalogo: [{0}]", ex.Message), ex)
-
         End Try
 
         Dim dsExcel As DataSet = CLS_Excel.GetExcelDataXLSX(strFilenameCodigoPostal2)
