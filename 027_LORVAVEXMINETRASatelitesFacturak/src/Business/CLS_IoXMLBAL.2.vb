@@ -20,9 +20,8 @@ Namespace Business
             Try
                 Dim Comprobante As New CLS_ComprobanteInfo()
                 With Comprobante
-                    ' Every "utf-8" in the text becomes
-                    ' "utf-16", not only the one in the declaration. The declared encoding then
-                    ' matches the in-memory string that StringReader reads.
+                    ' Every "utf-8" in the text becomes "utf-16", not only the declaration's. The
+                    ' declared encoding then matches the in-memory string that StringReader reads.
                     .CFDXML = CLS_ImportCFDBAL.ReadTextFile(FullFileName, Nothing).Replace("utf-8", "utf-16")
 
 
