@@ -169,8 +169,6 @@ Partial Public Class CLS_IoXMLBAL
                                                     blnValid = ds.Tables("Retencion").Columns.Contains("TipoFactor")
                                                     If blnValid.ToString Then o_Concepto.Ret_TipoFactor = drConceptoRet("TipoFactor").ToString
 
-                                                    ' The withholding rate is read from the column
-                                                    ' "TasaoCuota", as is the transfer rate.
                                                     blnValid = ds.Tables("Retencion").Columns.Contains("TasaoCuota")
                                                     If blnValid.ToString Then o_Concepto.Ret_TasaoCuota = If(drConceptoRet("TasaoCuota").ToString = String.Empty, 0I, drConceptoRet("TasaoCuota").ToString)
 
