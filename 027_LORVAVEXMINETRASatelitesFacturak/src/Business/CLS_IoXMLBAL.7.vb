@@ -112,8 +112,7 @@ Namespace Business
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917051395))
                         If CBool(column.ToString()) Then
                             ' An empty cell gives "" from ToString, and parsing "" throws
-                            ' FormatException. Numeric text is parsed with the invariant
-                            ' culture.
+                            ' FormatException. Numbers are read with the invariant culture.
                             gCD.Cantidad = Double.Parse(resRow(p.a(917051395)).ToString(), CultureInfo.InvariantCulture)
                         End If
                         column = resultDS.Tables(p.a(917051442)).Columns.Contains(p.a(917051408))
