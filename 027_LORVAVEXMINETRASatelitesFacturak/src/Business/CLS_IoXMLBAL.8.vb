@@ -9,7 +9,6 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
-Imports System.Linq
 Imports System.Globalization
 
 Namespace Business

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Linq
 Imports System.Xml
 Imports System.Xml.Serialization
 Imports System.Xml.Xsl
