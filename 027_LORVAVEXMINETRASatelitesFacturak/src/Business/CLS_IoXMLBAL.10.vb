@@ -729,8 +729,8 @@ Namespace Business
                                     End If
                                 End If
 
-                                ' Every readable file has been attempted once idx - 1 equals the
-                                ' count of readable files. For example, 250 files with 5
+                                ' Every file with a readable, unrepeated UUID has been attempted
+                                ' once idx - 1 equals their count. For example, 250 files with 5
                                 ' unreadable finish when idx - 1 reaches 245.
                                 If Files.Count - errorCount = (idx - 1) Then
                                     ImportComplete = True
