@@ -155,16 +155,11 @@ Namespace BusinessLayer
                                     uuidFile = GetUUID(fileInfo.FullName)
                                     cancelado = DicFiles.Values(iFile + j)
 
-                                    ' A file without a UUID gets no status row and no log detail.
-                                    ' It is only counted in errorCont, which is taken off the
-                                    ' totals shown and the end-of-loop check.
-                                    If String.IsNullOrEmpty(uuidFile) Then
-                                        errorCont += 1
-                                        Continue For
-                                    End If
-
-                                    ' A UUID already taken in this import is counted in errorCont too.
-                                    If strUUIDs.Contains("'" & Funciones.sqlEscape(uuidFile) & "'") Then
+                                    ' A file without a UUID, or with one already taken in this
+                                    ' import, gets no status row and no log detail. It is only
+                                    ' counted in errorCont, which is taken off the totals shown and
+                                    ' the end-of-loop check.
+                                    If String.IsNullOrEmpty(uuidFile) OrElse strUUIDs.Contains("'" & Funciones.sqlEscape(uuidFile) & "'") Then
                                         errorCont += 1
                                         Continue For
                                     End If
