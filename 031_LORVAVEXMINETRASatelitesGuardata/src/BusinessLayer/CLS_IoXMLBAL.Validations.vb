@@ -131,7 +131,7 @@ Namespace BusinessLayer
 
                     If DicFiles.Count > 0 Then
                         ' Whole passes over DicFiles repeat until the rows handled (cont - 1)
-                        ' equal the files that had a UUID (DicFiles.Count - errorCont).
+                        ' equal the files with a new UUID (DicFiles.Count - errorCont).
                         Do While Not isValidResult
                             ' Files go in batches of up to 1000, with one existence lookup and one
                             ' bulk insert per batch. For example, 2500 files give batches starting
