@@ -1075,8 +1075,8 @@ Public Class CLS_DashBoard
     ''' position with LevelColumns, and it must have no more parts than there are level columns. A
     ''' key with every level filled and a stored snapshot prints one row from that snapshot.
     ''' Otherwise the workspace table is queried, one row is printed per child with its data
-    ''' columns summed, and each result is also added into the running total. Needs WorkSpaceId &gt; 0 and every level column
-    ''' present in the workspace table schema.
+    ''' columns summed, and each result is also added into the running total. Needs
+    ''' WorkSpaceId &gt; 0 and every level column present in the workspace table schema.
     ''' </summary>
     Private Sub BuildText(ByVal nivel_d As String, ByVal encabezado As String, ByVal departamento As String, ByVal nivel_d_dt As DataTable, ByVal initial_presentation_ds As DataSet, ByVal stored_procedure_ds As DataSet)
         Dim i As Integer
@@ -1208,9 +1208,8 @@ Public Class CLS_DashBoard
                 For Each column In data2.Columns
                     Try
                         dr(column.ColumnName.Trim) = IIf((Not IsDBNull(data2.Rows(0)(column.ColumnName.Trim)) AndAlso Not Double.IsNaN(CDbl(data2.Rows(0)(column.ColumnName.Trim)))), data2.Rows(0)(column.ColumnName.Trim), 0)
-                        ' The divisor check rounds, so a base between -0.5 and
-                        ' 0.5 counts as zero and gives a percentage of 0. A missing or non-numeric
-                        ' base also gives 0.
+                        ' The divisor check rounds, so a base between -0.5 and 0.5 counts as zero
+                        ' and gives a percentage of 0. A missing or non-numeric base also gives 0.
                         If Not IsDBNull(data2.Rows(0)(column.ColumnName.Trim)) AndAlso IsNumeric(data2.Rows(0)(column.ColumnName.Trim)) AndAlso (Not data1 Is Nothing) AndAlso (data1.Rows.Count > 0) AndAlso Not IsDBNull(data1.Rows(0)(column.ColumnName.Trim)) AndAlso IsNumeric(data1.Rows(0)(column.ColumnName.Trim)) AndAlso (Math.Round(CDbl(data1.Rows(0)(column.ColumnName.Trim))) <> 0) Then
                             dr(column.ColumnName.Trim & GLOBAL_VAR_PERCENT_COL) = (data2.Rows(0)(column.ColumnName.Trim) / data1.Rows(0)(column.ColumnName.Trim))
                         Else
