@@ -657,11 +657,13 @@ Namespace Business
                 Catch ex As Exception
                     ' Rollback runs only when a transaction was opened. Errors raised while
                     ' rolling back or disposing are swallowed, so the original exception is the
-                    ' one rethrown.
+                    ' one rethrown. SQLCmdWT is set to Nothing so the outer handler does not roll
+                    ' back a second time.
                     If SQLCmdWT IsNot Nothing AndAlso SQLCmdWT.Transaction IsNot Nothing Then
                         Try
                             SQLCmdWT.RollBackTransaction()
                             SQLCmdWT.Dispose()
+                            SQLCmdWT = Nothing
                         Catch
                         End Try
                     End If
