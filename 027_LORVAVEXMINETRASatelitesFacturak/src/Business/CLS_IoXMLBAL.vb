@@ -76,6 +76,7 @@ Namespace Business
             Dim BitacoraBAL As New CLS_BitacoraBAL() With {.ConnectionString = ConnectionString}
 
             Dim vCFDIXML As New CLS_ComprobanteInfo()
+            Try
             ' The text is read once for the DataSet, with the nomina12 prefix and schema location
             ' rewritten to the nomina 1.1 ones before parsing. Only this in-memory copy changes;
             ' the typed loaders and the stored _CfdiXml read the file on disk unchanged.
@@ -95,7 +96,6 @@ Namespace Business
             '--Lectura desde Dataset 
             xmlDataSet.ReadXml(strReader)
 
-            Try
                 If Not IsValid(FilePath) Then
                     ' Returning here still runs the Finally block, so an invalid file is audited
                     ' and saved to the log, but the caller receives Nothing instead of the row.
@@ -394,7 +394,7 @@ Namespace Business
                             End If
 
                             'IMPUESTOS RETENIDOS - CFDI 3.3
-                            If actRow.Table.Columns.Contains("TotalImpuestosRetenidos") Then
+                            If actRow.Table.Columns.Contains("TotalImpuestosRetenidos") AndAlso Comprobante.Impuestos IsNot Nothing Then
                                 actRow("TotalImpuestosRetenidos") = Comprobante.Impuestos.TotalImpuestosRetenidos
                             End If
 
@@ -500,14 +500,13 @@ Namespace Business
                     BitacoraInfo.Usuario = "Origen"
                     BitacoraInfo.Evento = "Importado Web"
 
-                    'Agrega a la bitácora
-                    BitacoraBAL.Save(BitacoraInfo)
-
                     ' For web imports a failed row is raised again as an exception carrying the
-                    ' stored message, after the Save above. The Save at the end of the block is
+                    ' stored message, after it is saved to the log. The Save at the end of the block is
                     ' then skipped, Id_Bitacora stays unset and no row is returned.
-                    If actRow("_Status") = 2 Then
+                    If Not IsDBNull(actRow("_Status")) AndAlso actRow("_Status") = 2 Then
                         If Not IsDBNull(actRow("Message")) AndAlso Not String.IsNullOrEmpty(actRow("Message")) Then
+                            'Agrega a la bitácora
+                            BitacoraBAL.Save(BitacoraInfo)
                             Throw New Exception(actRow("Message"))
                         End If
                     End If
