@@ -23,6 +23,7 @@ Partial Public Class CLS_PolizasBAL
     Private Const cFacturasPolizasnotasdecredito As String = "cFacturasPolizasnotasdecredito"
     Private Const cNotasCredito As String = "cNotasCredito"
     Private Const cOperatorMayorOIgualQue As String = "cOperatorMayorOIgualQue"
+    Private Const cOperatorMenorOIgualQue As String = "Menor Igual a"
     Private Const cProveedores As String = "cProveedores"
     Private Const cProvider As String = "cProvider"
     Private Const cProvisiones As String = "cProvisiones"
@@ -134,7 +135,7 @@ Partial Public Class CLS_PolizasBAL
                 wFacturas.FilterName = cDateto
                 wFacturas.FilterPrompt = "Fecha final"
                 wFacturas.FieldType = cTypeDate
-                wFacturas.CompareOperator = cOperatorMayorOIgualQue
+                wFacturas.CompareOperator = cOperatorMenorOIgualQue
                 wFacturas.Obligatorio = True
                 wLstReportQuestionObjects.Add(wFacturas)
 
@@ -250,7 +251,7 @@ Partial Public Class CLS_PolizasBAL
                 wFacturasproveedores.FilterName = cDateto
                 wFacturasproveedores.FilterPrompt = "Fecha final"
                 wFacturasproveedores.FieldType = cTypeDate
-                wFacturasproveedores.CompareOperator = cOperatorMayorOIgualQue
+                wFacturasproveedores.CompareOperator = cOperatorMenorOIgualQue
                 wFacturasproveedores.Obligatorio = True
                 wLstReportQuestionObjects.Add(wFacturasproveedores)
 
@@ -363,7 +364,7 @@ Partial Public Class CLS_PolizasBAL
                 wFacturas.FilterName = cDateto
                 wFacturas.FilterPrompt = "Fecha final"
                 wFacturas.FieldType = cTypeDate
-                wFacturas.CompareOperator = cOperatorMayorOIgualQue
+                wFacturas.CompareOperator = cOperatorMenorOIgualQue
                 wFacturas.Obligatorio = True
                 wLstReportQuestionObjects.Add(wFacturas)
 
