@@ -368,10 +368,10 @@ Namespace Business
             Recibo(FieldName.NumSeguridadSocial) = InvoiceEntity.NumSeguridadSocial
 
             ' SQL Server datetime starts in 1753, so an unset date such as year 1 would not fit.
-            ' Dates before 1753 are replaced with the value 1754.
-            Recibo(FieldName.FechaPago) = IIf(InvoiceEntity.FechaPago.Year < 1753, 1754, InvoiceEntity.FechaPago)
-            Recibo(FieldName.FechaInicialPago) = IIf(InvoiceEntity.FechaInicialPago.Year < 1753, 1754, InvoiceEntity.FechaInicialPago)
-            Recibo(FieldName.FechaFinalPago) = IIf(InvoiceEntity.FechaFinalPago.Year < 1753, 1754, InvoiceEntity.FechaFinalPago)
+            ' Dates before 1753 are replaced with the date 1 January 1754.
+            Recibo(FieldName.FechaPago) = IIf(InvoiceEntity.FechaPago.Year < 1753, New DateTime(1754, 1, 1), InvoiceEntity.FechaPago)
+            Recibo(FieldName.FechaInicialPago) = IIf(InvoiceEntity.FechaInicialPago.Year < 1753, New DateTime(1754, 1, 1), InvoiceEntity.FechaInicialPago)
+            Recibo(FieldName.FechaFinalPago) = IIf(InvoiceEntity.FechaFinalPago.Year < 1753, New DateTime(1754, 1, 1), InvoiceEntity.FechaFinalPago)
             Recibo(FieldName.NumDiasPagados) = InvoiceEntity.NumDiasPagados
             Recibo(FieldName.Departamento) = InvoiceEntity.Departamento
             Recibo(FieldName.CLABE) = InvoiceEntity.Clabe
