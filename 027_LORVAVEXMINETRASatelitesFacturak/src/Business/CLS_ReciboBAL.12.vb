@@ -24,10 +24,10 @@ Partial Public Class CLS_ReciboBAL
         dataRow(FieldName.Version) = NominaEntity.Version
         dataRow(FieldName.TipoNomina) = NominaEntity.TipoNomina
         ' Years before 1753 fall outside the SQL Server datetime range, and an unset DateTime
-        ' (year 1) would be among them, so such dates are replaced with 1754 here.
-        dataRow(FieldName.FechaPago) = IIf(NominaEntity.FechaPago.Year < 1753, 1754, NominaEntity.FechaPago)
-        dataRow(FieldName.FechaInicialPago) = IIf(NominaEntity.FechaInicialPago.Year < 1753, 1754, NominaEntity.FechaInicialPago)
-        dataRow(FieldName.FechaFinalPago) = IIf(NominaEntity.FechaFinalPago.Year < 1753, 1754, NominaEntity.FechaFinalPago)
+        ' (year 1) would be among them, so such dates are replaced with 1 January 1754 here.
+        dataRow(FieldName.FechaPago) = IIf(NominaEntity.FechaPago.Year < 1753, New DateTime(1754, 1, 1), NominaEntity.FechaPago)
+        dataRow(FieldName.FechaInicialPago) = IIf(NominaEntity.FechaInicialPago.Year < 1753, New DateTime(1754, 1, 1), NominaEntity.FechaInicialPago)
+        dataRow(FieldName.FechaFinalPago) = IIf(NominaEntity.FechaFinalPago.Year < 1753, New DateTime(1754, 1, 1), NominaEntity.FechaFinalPago)
         dataRow(FieldName.NumDiasPagados) = NominaEntity.NumDiasPagados
 
         If Not NominaEntity.Emisor Is Nothing Then
@@ -54,7 +54,7 @@ Partial Public Class CLS_ReciboBAL
         If Not NominaEntity.Receptor Is Nothing Then
             dataRow(FieldName.CURP) = IIf(NominaEntity.Receptor.Curp = Nothing, DBNull.Value, NominaEntity.Receptor.Curp)
             dataRow(FieldName.NumSeguridadSocial) = IIf(NominaEntity.Receptor.NumSeguridadSocial = Nothing, DBNull.Value, NominaEntity.Receptor.NumSeguridadSocial)
-            ' Unlike the payment dates, this one is replaced with 1 January 1754 as a DateTime.
+            ' Like the payment dates, this one is replaced with 1 January 1754 as a DateTime.
             dataRow(FieldName.FechaInicioRelLaboral) = IIf(NominaEntity.Receptor.FechaInicioRelLaboral.Year < 1753, New DateTime(1754, 1, 1), NominaEntity.Receptor.FechaInicioRelLaboral)
             dataRow(FieldName.Antiguedad) = IIf(NominaEntity.Receptor.Antigüedad = Nothing, DBNull.Value, NominaEntity.Receptor.Antigüedad)
             dataRow(FieldName.TipoContrato) = IIf(NominaEntity.Receptor.TipoContrato = Nothing, DBNull.Value, NominaEntity.Receptor.TipoContrato)
