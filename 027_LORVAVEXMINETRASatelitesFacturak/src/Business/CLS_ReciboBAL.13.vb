@@ -168,7 +168,7 @@ Partial Public Class CLS_ReciboBAL
                                                 End If
 
                                                 If Ds.Tables.Contains(p.a(917048668)) Then
-                                                    For Each row2 As DataRow In Ds.Tables(p.a(917048668)).Rows
+                                                    For Each row2 As DataRow In FilasRelacionadas(ROW, Ds.Tables(p.a(917048668)))
                                                         Dim newSubsidio As New CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity
                                                         With newSubsidio
                                                             If Ds.Tables(p.a(917048668)).Columns.Contains(p.a(917048613)) Then
@@ -183,7 +183,7 @@ Partial Public Class CLS_ReciboBAL
                                                 End If
 
                                                 If Ds.Tables.Contains(p.a(917048587)) Then
-                                                    For Each row3 As DataRow In Ds.Tables(p.a(917048587)).Rows
+                                                    For Each row3 As DataRow In FilasRelacionadas(ROW, Ds.Tables(p.a(917048587)))
                                                         Dim newComp As New CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity
                                                         With newComp
                                                             If Ds.Tables(p.a(917048587)).Columns.Contains(p.a(917048552)) Then
@@ -529,6 +529,19 @@ Partial Public Class CLS_ReciboBAL
         Catch ex As Exception
             Throw New Exception(ex.Message & p.a(917062579) & ex.StackTrace)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Returns the rows of hija that belong to padre through a DataRelation. When no relation
+    ''' links the two tables, all rows of hija are returned.
+    ''' </summary>
+    Private Function FilasRelacionadas(ByVal padre As DataRow, ByVal hija As DataTable) As DataRow()
+        For Each rel As DataRelation In padre.Table.ChildRelations
+            If rel.ChildTable Is hija Then
+                Return padre.GetChildRows(rel)
+            End If
+        Next
+        Return hija.Select()
     End Function
 
 #End Region
