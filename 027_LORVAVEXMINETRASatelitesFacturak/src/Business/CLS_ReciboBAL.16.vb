@@ -135,6 +135,8 @@ Partial Public Class CLS_ReciboBAL
                     'OtrosPagos
                     If ds.Tables.Contains(MinetraCore.Constantes.Tablas.OtrosPagosCabecera) AndAlso ds.Tables.Contains(MinetraCore.Constantes.Tablas.OtrosPagos) AndAlso ds.Tables(MinetraCore.Constantes.Tablas.OtrosPagos).Rows.Count > 0 Then
                         complementoNomina.OtrosPagos = New List(Of CFDLib.Entities.Complementos.Nomina12.OtroPagoEntity)
+                        Dim indiceSubsidio As Integer = 0
+                        Dim indiceCompensacion As Integer = 0
                         For Each row As System.Data.DataRow In ds.Tables(MinetraCore.Constantes.Tablas.OtrosPagos).Rows
                             Dim otroPago As New CFDLib.Entities.Complementos.Nomina12.OtroPagoEntity
                             If ds.Tables(MinetraCore.Constantes.Tablas.OtrosPagos).Columns.Contains(MinetraCore.Constantes.Campos.TipoOtroPago) Then
@@ -149,25 +151,24 @@ Partial Public Class CLS_ReciboBAL
                             If ds.Tables(MinetraCore.Constantes.Tablas.OtrosPagos).Columns.Contains(MinetraCore.Constantes.Campos.Importe) Then
                                 otroPago.Importe = row.Item(MinetraCore.Constantes.Campos.Importe)
                             End If
-                            ' The subsidy table is not linked to the current other-payment row.
-                            ' Every other payment gets its own SubsidioAlEmpleoEntity built from
-                            ' that table, and when the table has several rows the last one wins.
-                            ' An empty table leaves SubsidioAlEmpleo unset.
-                            If ds.Tables.Contains(MinetraCore.Constantes.Tablas.SubsidioAlEmpleo) Then
-                                For Each rwSubsidioAlEmpleo As System.Data.DataRow In ds.Tables(MinetraCore.Constantes.Tablas.SubsidioAlEmpleo).Rows
+                            ' Only other payments of subsidy type (002) get a SubsidioAlEmpleoEntity.
+                            ' Subsidy rows are taken in table order, one per such payment. When no
+                            ' row remains, SubsidioAlEmpleo is left unset.
+                            If ds.Tables.Contains(MinetraCore.Constantes.Tablas.SubsidioAlEmpleo) AndAlso ds.Tables(MinetraCore.Constantes.Tablas.OtrosPagos).Columns.Contains(MinetraCore.Constantes.Campos.TipoOtroPago) AndAlso Convert.ToString(row.Item(MinetraCore.Constantes.Campos.TipoOtroPago)).Trim() = "002" AndAlso indiceSubsidio < ds.Tables(MinetraCore.Constantes.Tablas.SubsidioAlEmpleo).Rows.Count Then
+                                    Dim rwSubsidioAlEmpleo As System.Data.DataRow = ds.Tables(MinetraCore.Constantes.Tablas.SubsidioAlEmpleo).Rows(indiceSubsidio)
+                                    indiceSubsidio += 1
                                     Dim subsidioAlEmpleo As New CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity
                                     If ds.Tables(MinetraCore.Constantes.Tablas.SubsidioAlEmpleo).Columns.Contains(MinetraCore.Constantes.Campos.SubsidioCausado) Then
                                         subsidioAlEmpleo.SubsidioCausado = rwSubsidioAlEmpleo.Item(MinetraCore.Constantes.Campos.SubsidioCausado)
                                     End If
                                     otroPago.SubsidioAlEmpleo = subsidioAlEmpleo
 
-                                Next
                             End If
-                            ' Same rule as the subsidy: every other payment receives a
-                            ' compensation built from the last row of this table, with no link to
-                            ' the payment row itself.
-                            If ds.Tables.Contains(MinetraCore.Constantes.Tablas.CompensacionesSaldos) Then
-                                For Each dr As System.Data.DataRow In ds.Tables(MinetraCore.Constantes.Tablas.CompensacionesSaldos).Rows
+                            ' Same rule as the subsidy: only other payments of compensation type
+                            ' (004) receive a compensation, taking rows of this table in order.
+                            If ds.Tables.Contains(MinetraCore.Constantes.Tablas.CompensacionesSaldos) AndAlso ds.Tables(MinetraCore.Constantes.Tablas.OtrosPagos).Columns.Contains(MinetraCore.Constantes.Campos.TipoOtroPago) AndAlso Convert.ToString(row.Item(MinetraCore.Constantes.Campos.TipoOtroPago)).Trim() = "004" AndAlso indiceCompensacion < ds.Tables(MinetraCore.Constantes.Tablas.CompensacionesSaldos).Rows.Count Then
+                                    Dim dr As System.Data.DataRow = ds.Tables(MinetraCore.Constantes.Tablas.CompensacionesSaldos).Rows(indiceCompensacion)
+                                    indiceCompensacion += 1
                                     Dim compensacionSaldosAFavor As New CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity
                                     If ds.Tables(MinetraCore.Constantes.Tablas.CompensacionesSaldos).Columns.Contains(MinetraCore.Constantes.Campos.SaldoAFavor) Then
                                         compensacionSaldosAFavor.SaldoAFavor = dr.Item(MinetraCore.Constantes.Campos.SaldoAFavor)
@@ -179,7 +180,6 @@ Partial Public Class CLS_ReciboBAL
                                         compensacionSaldosAFavor.RemanenteSalFav = dr.Item(MinetraCore.Constantes.Campos.RemanenteSalFav)
                                     End If
                                     otroPago.CompensacionSaldosAFavor = compensacionSaldosAFavor
-                                Next
                             End If
                             complementoNomina.OtrosPagos.Add(otroPago)
                         Next
