@@ -381,11 +381,13 @@ Namespace Business
             End If
         End With
 
-        ' The attachment is written under the same ActualizarPorChk condition as the report.
-        If sqlInfo.ActualizarPorChk Then
+        ' The attachment is written under the same ActualizarPorChk condition as the report, and
+        ' only when the report file stands beside the program; otherwise the stored one is kept.
+        Dim fileName As String = "Reporte_de_Recibos.rpt"
+        Dim filePath As String = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName)
+        If sqlInfo.ActualizarPorChk AndAlso System.IO.File.Exists(filePath) Then
             Dim fileAttachBal As CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
-            Dim fileName As String = "Reporte_de_Recibos.rpt"
-            Dim array As Byte()
+            Dim array As Byte() = System.IO.File.ReadAllBytes(filePath)
 
             fileAttachBal = New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             ' The attachment is looked up by program section and report Id. An existing one is
