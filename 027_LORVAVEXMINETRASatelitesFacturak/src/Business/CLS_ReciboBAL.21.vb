@@ -519,8 +519,8 @@ Partial Public Class CLS_ReciboBAL
             With Item
                 .Coord_X = 300
                 .Coord_Y = 285
-                .Description = "unidad_3"
-                .FieldName = "unidad_3"
+                .Description = "DESCRIPCION"
+                .FieldName = "DESCRIPCION"
                 .FieldType = "TEXT"
                 .Hide = False
                 .Length = 70
