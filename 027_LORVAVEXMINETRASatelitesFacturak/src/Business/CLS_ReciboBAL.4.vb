@@ -75,9 +75,9 @@ Namespace Business
             dtrow(FieldName.NumSeguridadSocial) = nominaEntity.NumSeguridadSocial
             ' Payment dates with a year before 1753, such as an unset DateTime, are replaced
             ' before they reach the row.
-            dtrow(FieldName.FechaPago) = IIf(nominaEntity.FechaPago.Year < 1753, 1754, nominaEntity.FechaPago)
-            dtrow(FieldName.FechaInicialPago) = IIf(nominaEntity.FechaInicialPago.Year < 1753, 1754, nominaEntity.FechaInicialPago)
-            dtrow(FieldName.FechaFinalPago) = IIf(nominaEntity.FechaFinalPago.Year < 1753, 1754, nominaEntity.FechaFinalPago)
+            dtrow(FieldName.FechaPago) = IIf(nominaEntity.FechaPago.Year < 1753, New DateTime(1754, 1, 1), nominaEntity.FechaPago)
+            dtrow(FieldName.FechaInicialPago) = IIf(nominaEntity.FechaInicialPago.Year < 1753, New DateTime(1754, 1, 1), nominaEntity.FechaInicialPago)
+            dtrow(FieldName.FechaFinalPago) = IIf(nominaEntity.FechaFinalPago.Year < 1753, New DateTime(1754, 1, 1), nominaEntity.FechaFinalPago)
             dtrow(FieldName.NumDiasPagados) = nominaEntity.NumDiasPagados
             dtrow(FieldName.Departamento) = nominaEntity.Departamento
 
@@ -126,9 +126,9 @@ Namespace Business
                                                                                     clavenom As String) As DataRow
             dtrow(FieldName.Version) = nominaEntity.Version
             dtrow(FieldName.TipoNomina) = nominaEntity.TipoNomina
-            dtrow(FieldName.FechaPago) = IIf(nominaEntity.FechaPago.Year < 1753, 1754, nominaEntity.FechaPago)
-            dtrow(FieldName.FechaInicialPago) = IIf(nominaEntity.FechaInicialPago.Year < 1753, 1754, nominaEntity.FechaInicialPago)
-            dtrow(FieldName.FechaFinalPago) = IIf(nominaEntity.FechaFinalPago.Year < 1753, 1754, nominaEntity.FechaFinalPago)
+            dtrow(FieldName.FechaPago) = IIf(nominaEntity.FechaPago.Year < 1753, New DateTime(1754, 1, 1), nominaEntity.FechaPago)
+            dtrow(FieldName.FechaInicialPago) = IIf(nominaEntity.FechaInicialPago.Year < 1753, New DateTime(1754, 1, 1), nominaEntity.FechaInicialPago)
+            dtrow(FieldName.FechaFinalPago) = IIf(nominaEntity.FechaFinalPago.Year < 1753, New DateTime(1754, 1, 1), nominaEntity.FechaFinalPago)
             dtrow(FieldName.NumDiasPagados) = nominaEntity.NumDiasPagados
 
             ' Emisor Nomina
