@@ -94,6 +94,7 @@ Partial Public Class CLS_ReciboBAL
                             BookDataset.HeaderTable.Rows.Add(filaP1)
                         Next
                     End If
+                Next
 
                     If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
 
@@ -129,7 +130,6 @@ Partial Public Class CLS_ReciboBAL
 
                     End If
 
-                Next
             End If
 
             'Nomina12 OtrosPagos
@@ -201,8 +201,8 @@ Partial Public Class CLS_ReciboBAL
                     ' saved for any complement and the method returns Nothing.
                     If cfdiXml.Tables.Contains("Nomina") AndAlso cfdiXml.Tables("Nomina").Rows.Count > 0 AndAlso cfdiXml.Tables("Nomina").Columns.Contains("Version") Then
                         ' rowIndex pairs the n-th Nomina entity with the n-th Nomina row read from
-                        ' the XML, so the list must be in document order. rowIndex only advances
-                        ' when a set of rows is saved.
+                        ' the XML, so the list must be in document order. rowIndex advances
+                        ' once per 1.2 complement, whether or not rows are saved.
                         If (cfdiXml.Tables("Nomina").Rows(rowIndex)("Version").ToString() = "1.2") Then
                             versionNomina = "1.2"
                             If rowIndex > 0 Then
@@ -236,6 +236,8 @@ Partial Public Class CLS_ReciboBAL
                                 ' One payroll key per saved 1.2 complement, read from the first
                                 ' row of its set. The caller must pass a list that is not Nothing.
                                 ListCveNomina.Add(CStr(Nomina12BookDataset3_3.HeaderTable.Rows(0)(FieldName.ClaveNomina)))
+                            Else
+                                rowIndex += 1
                             End If
                         Else
                             ' A complement whose version is not 1.2 is saved as a single summary,
