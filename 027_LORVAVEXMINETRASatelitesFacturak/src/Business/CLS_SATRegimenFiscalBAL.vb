@@ -212,10 +212,12 @@ Namespace Business
                     Dim dt As DataTable = _ds.Tables(0)
 
                     m_DAL.VerifyData(dt)
+                    Return True
 
                 End If
             End If
 
+            Return False
         End Function
     End Class
 End Namespace
