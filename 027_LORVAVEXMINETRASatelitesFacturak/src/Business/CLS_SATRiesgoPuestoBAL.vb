@@ -166,9 +166,11 @@ Namespace Business
 
                     m_DAL.VerifyData(dt)
 
+                    Return True
                 End If
             End If
 
+            Return False
         End Function
     End Class
 End Namespace
