@@ -159,6 +159,7 @@ Namespace Business
 
 
             m_TipoIncapacidadDAL.VerifyData(dtExcel)
+            VerifyDataOK = True
 
             Return VerifyDataOK
 
