@@ -159,6 +159,7 @@ Namespace Business
 
 
             m_TipoJornadaDAL.VerifyData(dtExcel)
+            VerifyDataOK = True
 
             Return VerifyDataOK
 
