@@ -74,8 +74,8 @@ Partial Public Class CLS_gMaestraBAL
 
     ''' <summary>
     ''' Creates the cube only when no cube with the satellite's name exists. An existing cube is
-    ''' left as it is, including its report source. Any exception raised inside is caught and not
-    ''' passed on.
+    ''' left as it is, including its report source. Any exception raised inside is passed on to
+    ''' the caller.
     ''' </summary>
     Public Function GetCreateClientSupplierCube(ByVal Satellite As Integer, ByVal FieldMaestra As CLS_gMaestraInfo.FieldNames) As Object
         Dim objCube As CLS_OLAPCubeInfo
@@ -111,6 +111,7 @@ Partial Public Class CLS_gMaestraBAL
                 BalAttach.Save(objAttach)
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -389,7 +390,7 @@ Partial Public Class CLS_gMaestraBAL
 
             ' A result table that has the error column and at least one row is treated as a
             ' failure. The value in the first row becomes the message.
-            If (dt IsNot Nothing AndAlso dt.Columns.Contains(My.PPL.ID917100598)) And dt.Rows.Count > 0 Then
+            If (dt IsNot Nothing AndAlso dt.Columns.Contains(My.PPL.ID917100598)) AndAlso dt.Rows.Count > 0 Then
                 Throw New Exception(dt.Rows(0)(My.PPL.ID917100598).ToString())
             End If
 
