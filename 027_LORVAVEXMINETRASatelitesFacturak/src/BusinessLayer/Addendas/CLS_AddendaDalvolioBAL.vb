@@ -567,7 +567,7 @@ Namespace BusinessLayer.Addendas
 				lField = New CLS_Template_Fields
 				lField.Coord_X = 0
 				lField.Coord_Y = 0
-				lField.DefaultValue = "Serie"
+				lField.DefaultValue = String.Empty
 				lField.Description = "Existencias"
 				lField.Documentation = ""
 				lField.FieldName = "Existencias"
