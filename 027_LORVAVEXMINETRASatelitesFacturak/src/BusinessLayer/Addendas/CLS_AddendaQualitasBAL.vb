@@ -568,7 +568,7 @@ Public Class CLS_AddendaQualitasBAL
             With FieldTemp
                 .Coord_X = 5
                 .Coord_Y = 525
-                .DefaultValue = "COMP"
+                .DefaultValue = ""
                 .Description = "Origen"
                 .Documentation = "Origen"
                 .FieldName = "Origen"
