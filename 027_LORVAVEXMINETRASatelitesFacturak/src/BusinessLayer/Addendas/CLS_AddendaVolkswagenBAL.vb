@@ -474,7 +474,7 @@ Namespace BusinessLayer.Addendas
                     .Letter = String.Empty
                     .Read_Only = False
                     .SectionType = CoreFoundation.eBook.eSectionType.Detail
-                    .TabIndex = 115
+                    .TabIndex = 120
                     .Width = 100
                     LOCAL_Basic_Columns_Fields.Add(FieldProperties)
                 End With
