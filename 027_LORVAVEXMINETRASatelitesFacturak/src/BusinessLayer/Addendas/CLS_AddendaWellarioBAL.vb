@@ -65,12 +65,12 @@ Public Class CLS_AddendaWellarioBAL
                 Field.Coord_X = 5
                 Field.Coord_Y = 25
                 Field.DefaultValue = "47162"
-                Field.Description = "Tipo de Documento"
-                Field.Documentation = "Tipo de Documento"
+                Field.Description = "Folio Consecutivo"
+                Field.Documentation = "Folio Consecutivo"
                 Field.FieldName = "FolioFiscal"
                 Field.FieldType = "Cadena"
                 Field.isMandatory = True
-                Field.Length = 4
+                Field.Length = 5
                 Field.Letter = String.Empty
                 Field.Read_Only = True
                 Field.SectionType = "E"
