@@ -590,7 +590,9 @@ Public Class CLS_eFacturacion
         Dim lcls_ProductInfo_BAL As New CLS_ProductInfo()
         Dim lint_EstuderProduct_Info = lcls_ProductInfo_BAL.GetEntityObject()
 
-        If String.Compare(lint_EstuderProduct_Info.EstuderVersion, "1.5.3.94") <= 0 Then
+        ' An empty or unreadable version counts as old, so a new project runs the step too.
+        Dim lver_Estuder As Version = Nothing
+        If Not Version.TryParse(lint_EstuderProduct_Info.EstuderVersion, lver_Estuder) OrElse lver_Estuder <= New Version("1.5.3.94") Then
             Dim lcls_MenuFileBAL As New CLS_MENU_FILE()
             Dim lcls_MenuOptionToFind As New CLS_MenuOptionInfo() With {
                 .FileFullPath = OpenDocumentsModule,
@@ -787,7 +789,7 @@ Public Class CLS_eFacturacion
                 lcls_MenuBAL.CreateMenuOption(lint_MenuItemCategory, "Clientes", String.Empty, OptionTypeEnum.Form, String.Format(OpenDocumentsModule, Facturak), SchemeName, Nothing, CLS_ClienteBAL.INTEGRADORClient, Facturak)
 
                 'Menu Ventas
-                lint_MenuItemCategory = lcls_MenuBAL.CreateMenuItem(lint_MainOptionId, "Ventas", String.Empty, Facturak)
+                lint_MenuItemCategory = lint_VentasItemId
 
                 Dim lint_MenuItemIntegradorId As Integer
                 'Menu Ventas Retecion
@@ -817,7 +819,7 @@ Public Class CLS_eFacturacion
 
                 Dim lcls_OLAP As New CLS_OLAPCube()
                 'WebReports
-                Dim lint_WebReportsBIItemId As Integer = lcls_MenuBAL.CreateMenuItem(lint_MenuItemId, "Business Intelligence", String.Empty, Facturak)
+                Dim lint_WebReportsBIItemId As Integer = lcls_MenuBAL.CreateMenuItem(lint_MenuItemIntegradorId, "Business Intelligence", String.Empty, Facturak)
 
                 'Bi de Ventas
                 Dim lint_BIVentsItemId As Integer = lcls_MenuBAL.CreateMenuItem(lint_WebReportsBIItemId, "Ventas", String.Empty, Facturak)
@@ -906,9 +908,9 @@ Public Class CLS_eFacturacion
 
     Private Shared Sub ExecuteProgram(ByVal rutaDelArchivo As String, ByVal argumentosDelArchivo As String)
         Try
-            ' The existence check always tests OPENSSL_PATH & OPENSSL_EXE, whatever rutaDelArchivo
-            ' is. The missing-file message names that path too.
-            If System.IO.File.Exists(CLS_CFDLib.CLS_Comprobante.OPENSSL_PATH & CLS_CFDLib.CLS_Comprobante.OPENSSL_EXE) Then
+            ' The existence check tests rutaDelArchivo, the file to be run. The missing-file
+            ' message names that path too.
+            If System.IO.File.Exists(rutaDelArchivo) Then
 
                 Using oProcess As New Process()
                     Dim oStartInfo As New ProcessStartInfo(rutaDelArchivo, argumentosDelArchivo)
@@ -921,7 +923,7 @@ Public Class CLS_eFacturacion
                     oProcess.WaitForExit()
                 End Using
             Else
-                Throw New Exception(String.Format("El archivo {0} no existe, por favor verifique el pat", CLS_CFDLib.CLS_Comprobante.OPENSSL_PATH & CLS_CFDLib.CLS_Comprobante.OPENSSL_EXE))
+                Throw New Exception(String.Format("El archivo {0} no existe, por favor verifique el pat", rutaDelArchivo))
             End If
 
         Catch ex As Exception
