@@ -328,9 +328,10 @@ Public Class CLS_CancelacionCFDI
 
             'Verificar que no hayan pasado las 72 horas (3 días) para pedir la cancelación
             If ComprobanteInfo.FechaTimbrado.AddHours(72) > Now Then
+                Return False
             End If
 
-            Return False
+            Return True
         Catch ex As Exception
             Throw New Exception(String.Format("Error al consultar si la factura requiere aceptación. {0}", ex.Message))
         End Try
@@ -397,12 +398,15 @@ Public Class CLS_CancelacionCFDI
             sb.AppendLine("<table id='simple-table' class='table table-striped table-bordered table-hover' style='font-size:14px;'>")
             sb.AppendLine("	<thead>")
             sb.AppendLine("		<tr>")
+            sb.AppendLine("			<th>RFC emisor</th>")
             sb.AppendLine("			<th>Folio</th>")
+            sb.AppendLine("			<th>UUID</th>")
             sb.AppendLine("			<th>Total</th>")
-            sb.AppendLine("			<th>RFC receptor</th>")
             sb.AppendLine("			<th>Fecha cancelación</th>")
             sb.AppendLine("			<th>Status</th>")
             sb.AppendLine("		</tr>")
+            sb.AppendLine("	</thead>")
+            sb.AppendLine("	<tbody>")
             Dim lFechaString As String
             For Each dr As DataRow In dt.Rows
                 If String.IsNullOrWhiteSpace(dr.Item("fechasolicitud").ToString) Then
@@ -423,7 +427,7 @@ Public Class CLS_CancelacionCFDI
                 sb.AppendLine(String.Format("<td>{0}</td>", GetEstatusCancelacion(CType(dr.Item("estatuscancelacion"), CLS_ComprobanteInfo.eEstatusCancelacion))))
                 sb.AppendLine("		</tr>")
             Next
-            sb.AppendLine("	</thead>")
+            sb.AppendLine("	</tbody>")
             sb.AppendLine("</table>")
             Return sb.ToString
         Catch ex As Exception
@@ -455,7 +459,10 @@ Public Class CLS_CancelacionCFDI
             sb.AppendLine("			<th>Razón Social Receptor</th>")
             sb.AppendLine("			<th>Fecha emisión</th>")
             sb.AppendLine("			<th>Total</th>")
+            sb.AppendLine("			<th>Fecha respuesta</th>")
             sb.AppendLine("		</tr>")
+            sb.AppendLine("	</thead>")
+            sb.AppendLine("	<tbody>")
             sb.AppendLine("		<tr>")
             sb.AppendLine(String.Format("<td>{0}</td>", CancelacionInfo.UUID.ToString))
             sb.AppendLine(String.Format("<td>{0}</td>", CancelacionInfo.RFCReceptor.ToString))
@@ -464,7 +471,7 @@ Public Class CLS_CancelacionCFDI
             sb.AppendLine(String.Format("<td>{0}</td>", CancelacionInfo.Total.ToString("C2")))
             sb.AppendLine(String.Format("<td>{0}</td>", Date.Now.ToShortDateString.ToString))
             sb.AppendLine("		</tr>")
-            sb.AppendLine("	</thead>")
+            sb.AppendLine("	</tbody>")
             sb.AppendLine("</table>")
 
             Return sb.ToString
@@ -954,7 +961,7 @@ Public Class CLS_CancelacionCFDI
                 ComprobanteInfo.FolioCancelacion = lFolio
                 ' TryParse writes the enum's zero value when the PAC text names no ePSECFDI
                 ' member.
-                [Enum].TryParse(Of ePSECFDI)(lCFDICancelacionInfo.PAC, ComprobanteInfo.PSECFDICAN)
+                If lCFDICancelacionInfo IsNot Nothing Then [Enum].TryParse(Of ePSECFDI)(lCFDICancelacionInfo.PAC, ComprobanteInfo.PSECFDICAN)
             Else
                 lSerieInfo = Me.mSerieBAL.GetSerieFolio(SeriesDefault.ConsultasCancelacion, 0, lSqlCommandWithTransaction, False)
                 lFolio = lSerieInfo.NextFolio 'Obtenemos un folio incremental
@@ -973,7 +980,7 @@ Public Class CLS_CancelacionCFDI
                 .UUID_ = CancelacionInfo.UUID 'Inicalizamos el UUID
                 .FolioSerie_ = lSerieInfo.Serie 'inicializamos la serie del folio del pdf
                 .FolioNumber_ = CStr(lFolio) 'inicalizamos folio del pdf 
-                [Enum].TryParse(Of ePSECFDI)(lCFDICancelacionInfo.PAC, .PSECFDI_) 'Guardamos el PAC que se usó
+                If lCFDICancelacionInfo IsNot Nothing Then [Enum].TryParse(Of ePSECFDI)(lCFDICancelacionInfo.PAC, .PSECFDI_) 'Guardamos el PAC que se usó
             End With
 
             If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo)
@@ -2330,6 +2337,7 @@ Public Class CLS_CancelacionCFDI
                 End If
             End If
 
+            Return True
         Catch ex As Exception
             Throw New Exception(String.Format("{0}", ex.Message))
         End Try
@@ -2412,6 +2420,7 @@ Public Class CLS_CancelacionCFDI
                 End If
             End If
 
+            Return True
         Catch ex As Exception
             Throw New Exception(String.Format("{0}", ex.Message))
         End Try
