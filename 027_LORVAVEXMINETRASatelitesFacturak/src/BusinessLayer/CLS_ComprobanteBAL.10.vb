@@ -85,6 +85,7 @@ Namespace BusinessLayer
             Dim ComprobanteRow As DataRow
 
             Dim dsXMLinfo As DataSet
+            Dim strCFDXMLBackup As String = Nothing
 
             Try
 
@@ -152,9 +153,9 @@ Namespace BusinessLayer
 
                 Dim oAddendaBAL As New CLS_AddendaBAL
                 ' The removals below are given ComprobanteInfo itself. The XML kept here is
-                ' written back into CFDXML before the return, so the caller's object ends with its
-                ' original XML while the data set is read from the reduced one.
-                Dim strCFDXMLBackup As String = ComprobanteInfo.CFDXML
+                ' written back into CFDXML when the function ends, even on error, so the caller's
+                ' object ends with its original XML while the data set is read from the reduced one.
+                strCFDXMLBackup = ComprobanteInfo.CFDXML
 
                 ' CFDXML must not be Nothing, because Trim is called on it. An empty or blank
                 ' value skips both removals and the XML read, so the data set holds only the
@@ -341,6 +342,8 @@ Namespace BusinessLayer
                 Dim strMessage As String = String.Format("Error al generar el DataSet del comprobante: {0}", ex.Message)
                 Console.WriteLine(strMessage)
                 Throw New Exception(strMessage)
+            Finally
+                If strCFDXMLBackup IsNot Nothing Then ComprobanteInfo.CFDXML = strCFDXMLBackup
             End Try
         End Function
 
