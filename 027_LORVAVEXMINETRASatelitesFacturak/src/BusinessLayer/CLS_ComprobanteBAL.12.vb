@@ -150,7 +150,7 @@ Namespace BusinessLayer
                     If ds.Tables(TablasFacturas._Detail).Rows(0).Item(TablasFacturas._DetailConcept06) = TablasPorCobrarPagar._Servicio AndAlso ds.Tables(TablasFacturas._DeCompra).Columns.Contains(TablasFacturas._Master_Folio) = False Then
                         ds.Tables(TablasFacturas._DeCompra).Columns.Add(TablasFacturas._Master_Folio, Type.GetType(DataTypeString))
                     End If
-                Else
+                ElseIf ds.Tables.Contains(TablasFacturas._DeCompra) = False Then
                     ds.Tables.Add(TablasFacturas._DeCompra)
                 End If
 
@@ -172,7 +172,7 @@ Namespace BusinessLayer
                             ds.Tables(TablasFacturas._DetailRelated).Columns.Add(TablasFacturas._DetailRelatedTasa, Type.GetType(DataTypeDecimal))
                         End If
                     End If
-                Else
+                ElseIf ds.Tables.Contains(TablasFacturas._DetailRelated) = False Then
                     ds.Tables.Add(TablasFacturas._DetailRelated)
                 End If
 
