@@ -172,6 +172,7 @@ Partial Public Class CLS_ComprobanteBAL
                 template.Version = "3.0.34"
                 template.Update()
             End If
+            Return True
         Catch ex As Exception
             Dim mensaje As String = String.Format("Error al verificar la existencia de los libros de eFactura. Message: {0}", ex.Message)
             Console.WriteLine(mensaje)
@@ -181,7 +182,7 @@ Partial Public Class CLS_ComprobanteBAL
 
     Public Function CreateComprobanteBook() As Integer
         ' The year defaults to the current system year.
-        CreateComprobanteBook(Now.Year)
+        Return CreateComprobanteBook(Now.Year)
     End Function
 
     Public Function CreateComprobanteBook(Year As Integer) As Integer
@@ -240,7 +241,7 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     Public Shared Function CheckFields() As Integer
-        CheckFields(Now.Year)
+        Return CheckFields(Now.Year)
     End Function
 
     ''' <summary>
