@@ -604,8 +604,10 @@ Namespace BusinessLayer
                         Dim file_upper As String = outputFile.ToUpper()
                         Dim file_indexOf As Integer = file_upper.IndexOf(".XML")
                         ' Cuts at the first ".XML" in any case, e.g. "factura.xml" becomes
-                        ' "factura". A stored name without ".xml" makes Substring throw.
-                        outputFile = outputFile.Substring(0, file_indexOf)
+                        ' "factura". A stored name without ".xml" is kept as is.
+                        If file_indexOf >= 0 Then
+                            outputFile = outputFile.Substring(0, file_indexOf)
+                        End If
                     End If
 
                 End If
@@ -645,7 +647,7 @@ Namespace BusinessLayer
                     Dim expresion = String.Format(
                                     "?&re={0}&rr={1}&tt={2}&id={3}",
                                     RFCEmisor.Replace("-", ""),
-                                    RFCReceptor,
+                                    RFCReceptor.Replace("-", ""),
                                     tot.ToString("0000000000.000000"),
                                     UUID
                                 )
