@@ -88,7 +88,7 @@ Namespace BusinessLayer
 
                                 '//Colocamos los parametros necesarios para leer el QR
                                 Dim x() As String = GetConnectionString(ConnectionString)
-                                If x Is Nothing Or x.Count < 1 Then Throw New Exception("No se pudo obtener la cadena de conexión de la BD")
+                                If x Is Nothing OrElse x.Count < 4 Then Throw New Exception("No se pudo obtener la cadena de conexión de la BD")
 
                                 Dim mBalComprobante As New CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}
                                 Dim mDatabaseConnection As New CLS_DatabaseConnectionInfo() With {
@@ -179,7 +179,9 @@ Namespace BusinessLayer
                                         FileSystem.FileCopy($"{mDestination}.xml", mDestinationAutoFAsoc.Trim() + ".xml")
                                         FileSystem.FileCopy($"{mDestination}.pdf", mDestinationAutoFAsoc.Trim() + ".pdf")
                                     Catch EX2 As Exception
-
+                                        CLS_EventLog.WriteToEventLog($"Error al copiar los archivos de la factura {ComprobanteInfo.FolioSeries} {ComprobanteInfo.FolioNumber}: {EX2.Message}",
+                                                                     "Cyvivo error al enviar correo de dataOnQ",
+                                                                     EventLogEntryType.Error)
                                     End Try
                                 End If
                             Else
@@ -307,6 +309,9 @@ Namespace BusinessLayer
                         Try
                             mTxtReport.Export()
                         Catch EX As Exception
+                            CLS_EventLog.WriteToEventLog($"Error al exportar el reporte de la factura {ComprobanteInfo.FolioSeries} {ComprobanteInfo.FolioNumber}: {EX.Message}",
+                                                         "Cyvivo error al enviar correo de dataOnQ",
+                                                         EventLogEntryType.Error)
                             Return 0
                         End Try
                         mDiskOptions = Nothing
@@ -339,7 +344,7 @@ Namespace BusinessLayer
 
                         If Send Then
                             Try
-                                If ComprobanteInfo.Email IsNot String.Empty Then
+                                If ComprobanteInfo.Email <> String.Empty Then
 
                                     If mMailTemplateInfo.SendByWebService Then
                                         Dim mMinetraToolService As New LORVAVEX.MINETRA.Satelites.Facturak.MinetraToolService.Service1()
@@ -395,10 +400,12 @@ Namespace BusinessLayer
                                     '//3.1 Imprimimos el archivo físico de la comprobación
                                     Dim mProcessStartInfo As New ProcessStartInfo(ComprobanteInfo.PDFFile)
                                     mProcessStartInfo.WorkingDirectory = mExportFolder
+                                    mProcessStartInfo.Verb = "print"
 
-                                    Dim myProcess As New Process()
-                                    myProcess.StartInfo = mProcessStartInfo
-                                    myProcess.Start()
+                                    Using myProcess As New Process()
+                                        myProcess.StartInfo = mProcessStartInfo
+                                        myProcess.Start()
+                                    End Using
                                 End If
                                 Dim mBalFileFieldAttachmentBal As New CLS_FileFieldAttachmentBAL() With {.ConnectionString = ConnectionString}
                                 mBalFileFieldAttachmentBal.UploadFile(ComprobanteInfo.ComprobanteBookId, _
@@ -414,7 +421,6 @@ Namespace BusinessLayer
                                 mTxtReport.PrintToPrinter(ComprobanteInfo.Impresiones, False, 0, 0)
                             End If
                         End If
-                        ComprobanteInfo.IsSent = True
                         SetStatusEnvio(ComprobanteInfo)
 
                         Try
@@ -435,7 +441,9 @@ Namespace BusinessLayer
 
                             Return 1
                         Catch ex As Exception
-
+                            CLS_EventLog.WriteToEventLog($"Error al copiar los archivos de la factura {ComprobanteInfo.FolioSeries} {ComprobanteInfo.FolioNumber}: {ex.Message}",
+                                                         "Cyvivo error al enviar correo de dataOnQ",
+                                                         EventLogEntryType.Error)
                         End Try
                     Else
                         Throw (New Exception("No hay DATOS dentro del origen de datos del reporte"))
