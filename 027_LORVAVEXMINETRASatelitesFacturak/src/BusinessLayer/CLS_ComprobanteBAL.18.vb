@@ -129,11 +129,11 @@ Partial Public Class CLS_ComprobanteBAL
                 ' This is built before the reset below because it reads the original operation's
                 ' NumeroOrden, FolioSerie and FolioNumber, which are cleared or replaced
                 ' afterwards.
-                Dim observaciones As String = String.Format("DOCUMENTO RELACIONADO; RFC:{0}; CFDI:{1}; Serie:{2}; Folio:{3}; Tipo de Relación:04 Sustitución de los CFDI previos; NumeroOrden:{4}", OperationInfo.NumeroOrden, objDataSet.Rows(0)("Foliofiscal"), objDataSet.Rows(0)("SerieFolio"), OperationInfo.FolioSerie, OperationInfo.FolioNumber.ToString)
-
-                comprobanteTypeNewInfo = comprobanteTypeBal.GetTipoComprobante(serieInfoNew.OperationType)
+                Dim observaciones As String = String.Format("DOCUMENTO RELACIONADO; RFC:{0}; CFDI:{1}; Serie:{2}; Folio:{3}; Tipo de Relación:04 Sustitución de los CFDI previos; NumeroOrden:{4}", objDataSet.Rows(0)("Rfc"), objDataSet.Rows(0)("Foliofiscal"), OperationInfo.FolioSerie, OperationInfo.FolioNumber.ToString, OperationInfo.NumeroOrden)
 
                 If Not IsNothing(serieInfoNew) Then
+
+                    comprobanteTypeNewInfo = comprobanteTypeBal.GetTipoComprobante(serieInfoNew.OperationType)
 
                     ' The original's ids, folio, control number and generated flag are cleared so
                     ' none carry over into the credit note. Customer data is copied from the
