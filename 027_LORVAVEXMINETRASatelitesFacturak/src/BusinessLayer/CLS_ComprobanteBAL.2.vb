@@ -200,7 +200,7 @@ Namespace BusinessLayer
                     ComprobanteInfo.FolioCancelacion = FolioNumber
                     ' If PAC does not parse, TryParse writes the enum's zero value back into
                     ' PSECFDICAN.
-                    [Enum].TryParse(Of eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiInfo.PAC, ComprobanteInfo.PSECFDICAN)
+                    If CfdiInfo IsNot Nothing Then [Enum].TryParse(Of eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiInfo.PAC, ComprobanteInfo.PSECFDICAN)
                 Else
                     'De lo contrario se toma el nuevo folio
                     SerieInfo = serieBAL.GetSerieFolio("E", 0, Transaction, False)
@@ -300,8 +300,10 @@ Namespace BusinessLayer
 
                     .ComprobanteBookId = ComprobanteInfo.ComprobanteBookId
                     .ComprobanteId = ComprobanteInfo.Id
-                    .OperacionBookId = OperacionInfo.BookId
-                    .OperacionId = OperacionInfo.Id
+                    If OperacionInfo IsNot Nothing Then
+                        .OperacionBookId = OperacionInfo.BookId
+                        .OperacionId = OperacionInfo.Id
+                    End If
                 End With
 
                 Dim DetailsInfo As New CLS_FacturasCancelacion_Info.DetailsInfo
@@ -315,7 +317,7 @@ Namespace BusinessLayer
                     .FolioSerie_ = SerieInfo.Serie
                     .FolioNumber_ = Folio
                     ' If PAC does not parse, PSECFDI_ is set to the enum's zero value.
-                    [Enum].TryParse(Of eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiInfo.PAC, .PSECFDI_)
+                    If CfdiInfo IsNot Nothing Then [Enum].TryParse(Of eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiInfo.PAC, .PSECFDI_)
                 End With
                 ' Details loaded with an existing record are kept and the new entry is added after
                 ' them.
