@@ -156,9 +156,11 @@ Partial Public Class CLS_ComprobanteBAL
 
                                     ret = 1
 
-                                    OperaciontInfo2.IsCancelledonSAT = True
-                                    OperaciontInfo2.CancelledOnSAT = Now
-                                    OperacionDAO.UpdateStatusCanceladoOnSATCFDI(OperaciontInfo2)
+                                    If OperaciontInfo2 IsNot Nothing Then
+                                        OperaciontInfo2.IsCancelledonSAT = True
+                                        OperaciontInfo2.CancelledOnSAT = Now
+                                        OperacionDAO.UpdateStatusCanceladoOnSATCFDI(OperaciontInfo2)
+                                    End If
 
                                     ComprobanteInfo.isCancelledSAT = True
                                     ComprobanteInfo.CancelledOnSAT = Now
