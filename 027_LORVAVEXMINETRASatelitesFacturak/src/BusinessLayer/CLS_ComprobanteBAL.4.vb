@@ -405,12 +405,14 @@ Partial Public Class CLS_ComprobanteBAL
             ' The operation is found by the comprobante's series, book and operation id.
             OperacionInfo = OperacionDAO.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
 
-            OperacionInfo.IsProgramado = ComprobanteInfo.IsProgramado
-            OperacionInfo.IsPaid = ComprobanteInfo.IsPaid
-            OperacionInfo.PaidOn = ComprobanteInfo.PaidOn
-            OperacionInfo.EstadoPagado = ComprobanteInfo.EstadoPagado
-            OperacionDAO.UpdateStatusPagado(OperacionInfo)
-            OperacionDAO.UpdateStatusPagado2(OperacionInfo)
+            If OperacionInfo IsNot Nothing Then
+                OperacionInfo.IsProgramado = ComprobanteInfo.IsProgramado
+                OperacionInfo.IsPaid = ComprobanteInfo.IsPaid
+                OperacionInfo.PaidOn = ComprobanteInfo.PaidOn
+                OperacionInfo.EstadoPagado = ComprobanteInfo.EstadoPagado
+                OperacionDAO.UpdateStatusPagado(OperacionInfo)
+                OperacionDAO.UpdateStatusPagado2(OperacionInfo)
+            End If
 
             Return returnValue
         Catch ex As Exception
