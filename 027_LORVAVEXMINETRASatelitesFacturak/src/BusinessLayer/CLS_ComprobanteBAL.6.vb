@@ -173,6 +173,7 @@ Namespace BusinessLayer
                                     SourceReportDocument.Export()
                                     SourceReportDocument.Close()
                                     SourceReportDocument.Dispose()
+                                    ModifiedReportDocument.Dispose()
                                     DiskFileDestinationOptions = Nothing
                                 End If
                             End If
@@ -184,7 +185,7 @@ Namespace BusinessLayer
                             Then AttachmentList.Add(String.Format("{0}.xml", PDFFilePath))
                         If MailTemplateInfo.SendPdfFile _
                             Then AttachmentList.Add(String.Format("{0}.pdf", PDFFilePath))
-                        If MailTemplateInfo.SendIdReport > 0 _
+                        If MailTemplateInfo.SendIdReport > 0 AndAlso ReportFilePath <> String.Empty _
                             Then AttachmentList.Add(String.Format("{0}", ReportFilePath))
                         If FacturakConfigInfo.IsAutoSendAcuse Then
                             If ComprobanteInfo.isCancelledSAT Then
@@ -360,7 +361,7 @@ Namespace BusinessLayer
                 If m_ComprobanteInfo.CFDXML.ToLower.Contains("<timbrefiscaldigital ") Then
                     Dim j As Integer
                     j = m_ComprobanteInfo.CFDXML.ToLower.IndexOf("<timbrefiscaldigital ")
-                    Index = m_ComprobanteInfo.CFDXML.ToLower.IndexOf("sello=", j) + 10
+                    Index = m_ComprobanteInfo.CFDXML.ToLower.IndexOf("sellosat=", j) + 10
                     IndexEnd = m_ComprobanteInfo.CFDXML.ToLower.IndexOf("""", Index)
                     m_ComprobanteInfo.TimbreDigital = m_ComprobanteInfo.CFDXML.Substring(Index, IndexEnd - Index)
                 Else
