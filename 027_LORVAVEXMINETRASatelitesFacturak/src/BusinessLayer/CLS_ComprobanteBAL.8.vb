@@ -176,10 +176,10 @@ Partial Public Class CLS_ComprobanteBAL
                                 ReportBALLocal.IsCrystalReport(MailTemplateInfo.SendIdReport) Then
                                 Dim RPTFilePath As String = ReportBALLocal.GetRPTFilePath(Application.StartupPath, MailTemplateInfo.SendIdReport)
                                 If RPTFilePath IsNot Nothing AndAlso RPTFilePath.Trim() <> String.Empty Then
-                                    Dim TempReportDocument As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-                                    ' LoadRPT returns the document used from here on; the one
-                                    ' created on the line above is replaced.
+                                    Dim TempReportDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument
+                                    ' LoadRPT returns the document used from here on.
                                     TempReportDocument = CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL.LoadRPT(RPTFilePath, CollectionReportVariables)
+                                    Try
 
                                     ' This file is named by NumeroControl alone, so the cleanup
                                     ' below does not remove it and it stays in the temp folder.
@@ -195,8 +195,10 @@ Partial Public Class CLS_ComprobanteBAL
 
                                     ListOfFiles.Add(String.Format("{0}", FileDirectory))
 
-                                    TempReportDocument.Close()
-                                    TempReportDocument.Dispose()
+                                    Finally
+                                        TempReportDocument.Close()
+                                        TempReportDocument.Dispose()
+                                    End Try
                                     ExportOpts = Nothing
 
                                 End If
@@ -336,7 +338,7 @@ Partial Public Class CLS_ComprobanteBAL
     ''' </summary>
     Public Function CreatePDF(ByVal ComprobanteInfo As CLS_ComprobanteInfo, ByVal Comprobante As Boolean, ByVal OutPath As String)
         Dim SerieInfo As CLS_SerieInfo
-        Dim ReportDocumentHTML As CrystalDecisions.CrystalReports.Engine.ReportDocument
+        Dim ReportDocumentHTML As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
         Dim ExportOpts As DiskFileDestinationOptions
         Dim RdlcFilePath As String
         Dim strAttachment As String
@@ -390,6 +392,11 @@ Partial Public Class CLS_ComprobanteBAL
             Return If(strAttachment <> String.Empty, String.Format("{0}.pdf", strAttachment), String.Empty)
         Catch ex As Exception
             Return String.Empty
+        Finally
+            If ReportDocumentHTML IsNot Nothing Then
+                ReportDocumentHTML.Close()
+                ReportDocumentHTML.Dispose()
+            End If
         End Try
 
     End Function
