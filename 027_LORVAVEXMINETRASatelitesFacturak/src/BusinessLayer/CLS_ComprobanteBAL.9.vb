@@ -136,6 +136,7 @@ Namespace BusinessLayer
                                             ' MemoryStream before the report is read back from
                                             ' BaseStream.
                                             newReportStream.Flush()
+                                            newReportStream.BaseStream.Position = 0
                                             Dim rptToExport As DevExpress.XtraReports.UI.XtraReport = DevExpress.XtraReports.UI.XtraReport.FromStream(newReportStream.BaseStream, True)
                                             rptToExport.Watermark.Text = IIf(ComprobanteInfo.IsCancelled, "CANCELADA", String.Empty)
                                             rptToExport.XmlDataPath = String.Format("{0}", gSystemConfig.TempDirectory)
@@ -283,6 +284,7 @@ Namespace BusinessLayer
 
                 ' An existing file with this name is overwritten.
                 Dim Writer As New StreamWriter(FileName)
+                Try
                 ' Rows are written grouped by voucher type, then by invoice date, so this sort
                 ' fixes the line order of the file.
                 Data.DefaultView.Sort = "tipo_comprobante asc, fecha_facturacion asc"
@@ -341,7 +343,7 @@ Namespace BusinessLayer
                             resFechaAnulado = Replace(dr("fecha_anulado").ToString, ",", "aa")
                             Dim archSerie As String = Replace(dr("archivo_serie").ToString, ",", "aa")
                             Dim archFolio As String = Replace(dr("archivo_folio").ToString, ",", "aa")
-                            sbCVE.Append(SelectCFDType(dr("archivo_rfc").ToString))
+                            sbCVE.Append(SelectCFDType(dr("tipo_comprobante").ToString))
                             sbCVE.Append("|")
                             sbCVE.Append(resFechaAnulado)
                             sbCVE.Append("|")
@@ -363,6 +365,10 @@ Namespace BusinessLayer
 
                     Writer.WriteLine(strDr)
                 Next
+                Catch
+                    Writer.Close()
+                    Throw
+                End Try
 
                 ' The writer is closed before it is returned, so callers cannot write to it.
                 Writer.Close()
