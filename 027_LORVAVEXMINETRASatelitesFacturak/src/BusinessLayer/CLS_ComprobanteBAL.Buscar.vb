@@ -74,7 +74,7 @@ Namespace BusinessLayer
         End Function
 
         Function MarcaEmployeeZalbeno(ByVal CveTrabajador As String) As Integer
-            m_ComprobanteDAO.MarcaEmployeeZalbeno(CveTrabajador)
+            Return m_ComprobanteDAO.MarcaEmployeeZalbeno(CveTrabajador)
         End Function
         Function GetIndexFromDataSet(ByVal DataSet As DataSet, ByVal TableName As String, ByVal FieldName As String) As Integer
             Try
@@ -316,6 +316,7 @@ Namespace BusinessLayer
                     End If
 
                 End With
+                Return ReportId.ToString
 
             Catch ex As Exception
 
