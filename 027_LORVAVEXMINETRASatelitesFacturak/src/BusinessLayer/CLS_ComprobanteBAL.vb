@@ -58,12 +58,13 @@ Partial Public Class CLS_ComprobanteBAL
     Public Property Transaction() As CLS_SqlCommandWithTransaction
 
     ''' <summary>
-    ''' Any exception is swallowed, and the function then returns 0.
+    ''' Any exception is rethrown to the caller.
     ''' </summary>
     Public Function UpdateEmail(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As Integer
         Try
             Return m_ComprobanteDAO.UpdateEmail(ComprobanteInfo)
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -157,7 +158,7 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     Public Function Save(ByVal ComprobanteInfo As CLS_ComprobanteInfo, ByVal Book_Name As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer
-        m_ComprobanteDAO = New CLS_ComprobanteDAO
+        m_ComprobanteDAO = New CLS_ComprobanteDAO With {.ConnectionString = ConnectionString}
         If Not ExisteComprobante(ComprobanteInfo, Book_Name) Then
             Return m_ComprobanteDAO.Insert(ComprobanteInfo, Book_Name)
         Else
@@ -178,7 +179,7 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     ''' <summary>
-    ''' A Nothing argument or any exception returns 0.
+    ''' A Nothing argument returns 0. Any exception is rethrown to the caller.
     ''' </summary>
     Public Function SetEstatusComprobante(ComprobanteInfo As CLS_ComprobanteInfo) As Integer
         Try
@@ -187,6 +188,7 @@ Partial Public Class CLS_ComprobanteBAL
                 Return m_ComprobanteDAO.UpdateStatusComprobante(ComprobanteInfo)
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -234,11 +236,13 @@ Partial Public Class CLS_ComprobanteBAL
                         ' folio and UUID.
                         If EsPago AndAlso ComprobanteInfo.OperationId <= 0 Then ComprobanteInfo.OperationId = GetOperationIdByPoliza(ComprobanteInfo.FolioNumber, ComprobanteInfo.UUID, serieInfo, vTransaccionesDAO)
                         vTransacciones = vTransaccionesDAO.GetOperacionByComprobante(serieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
-                        vTransacciones.IsCancelled = True
-                        ' CStr of a date uses the current culture, so the stored text depends on
-                        ' the machine's regional settings.
-                        vTransacciones.CancelledOn = CStr(Now())
-                        vTransaccionesDAO.UpdateStatusCancelado(vTransacciones)
+                        If vTransacciones IsNot Nothing Then
+                            vTransacciones.IsCancelled = True
+                            ' CStr of a date uses the current culture, so the stored text depends on
+                            ' the machine's regional settings.
+                            vTransacciones.CancelledOn = CStr(Now())
+                            vTransaccionesDAO.UpdateStatusCancelado(vTransacciones)
+                        End If
 
                         m_ComprobanteDAO = New CLS_ComprobanteDAO With {
                             .ConnectionString = ConnectionString
@@ -275,9 +279,11 @@ Partial Public Class CLS_ComprobanteBAL
                                 Throw New Exception("Cancelación Pagos fuera Producción, entonces No cancelar_ConsoleUI.")
                             End If
                         ElseIf ComprobanteInfo.isCancelledSAT Then
-                            vTransacciones.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
-                            vTransacciones.CancelledOnSAT = CStr(ComprobanteInfo.CancelledOnSAT)
-                            vTransaccionesDAO.UpdateStatusCanceladoOnSATCFDI(vTransacciones)
+                            If vTransacciones IsNot Nothing Then
+                                vTransacciones.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
+                                vTransacciones.CancelledOnSAT = CStr(ComprobanteInfo.CancelledOnSAT)
+                                vTransaccionesDAO.UpdateStatusCanceladoOnSATCFDI(vTransacciones)
+                            End If
                             m_ComprobanteDAO.UpdateStatusCanceladoOnSATCFDI(ComprobanteInfo)
 
                             Dim BAL = New CLS_InvoiceControlBAL()
@@ -315,7 +321,7 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     Public Function CancelaCFDIRetry(ComprobanteInfo As CLS_ComprobanteInfo, Optional ByVal EsPago As Boolean = False) As Integer
-        Dim configBAL = New CLS_GeneralConfigBAL
+        Dim configBAL = New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}
         Dim Config = configBAL.LoadGeneralConfiguracion
         Dim esFacturaRecibida As Boolean
         Dim CancelacionGenerada As Integer '0=se genera solicitud 1=se cancelo; -1=error, -2=Forma libre 
