@@ -226,7 +226,7 @@ Public Class CLS_FacturakServiceProxy
                                 oPAC.Proxy = proxy
                             End If
                         End If
-                        dt = oPAC.ValidateSATRequirementsWebService(eCFDDirection, sProcessedDirectory, ImportStatusCFD, dtCFDIn)
+                        dt = oPAC.ValidateSATRequirementsDetallado(eCFDDirection, sProcessedDirectory, ImportStatusCFD, dtCFDIn)
                     End Using
             End Select
         Catch ex As Exception
