@@ -149,7 +149,7 @@ Public Class CLS_FacturasCancelacion_BAL
         tplFactura.SectionType = "E"
         tplFactura.FieldType = eBook.BusinessLayer.CLS_Template_Fields.eFieldType.String
         tplFactura.FieldName = "Folio Asignado SAT"
-        tplFactura.Description = "Motivo"
+        tplFactura.Description = "Folio Asignado SAT"
         tplFactura.Coord_X = 5
         tplFactura.Coord_Y = 131
         tplFactura.Width = 112
@@ -395,7 +395,7 @@ Public Class CLS_FacturasCancelacion_BAL
         tplFactura.SectionType = "D"
         tplFactura.FieldType = eBook.BusinessLayer.CLS_Template_Fields.eFieldType.String
         tplFactura.FieldName = "msg_cancelacion"
-        tplFactura.Description = "RFC Emisor"
+        tplFactura.Description = "Msg Cancelacion"
         tplFactura.Coord_X = 5
         tplFactura.Coord_Y = 446
         tplFactura.Width = 112
