@@ -211,9 +211,9 @@ Public Class CLS_FideicomisoNoEmpresarialBAL
         objField.Coord_X = 379
         objField.Coord_Y = 59
         objField.Description = "Moneda extranjera"
-        ' This FieldName and Description repeat the ones used earlier for objField9; only the
-        ' coordinates, letter and documentation differ.
-        objField.FieldName = "Moneda extranjera"
+        ' This Description repeats the one used earlier for objField9; the FieldName, coordinates,
+        ' letter and documentation differ.
+        objField.FieldName = "Moneda_aportacion"
         objField.FieldType = "Character"
         objField.Documentation = "Moneda empleada para aportación"
         objField.Hide = False
