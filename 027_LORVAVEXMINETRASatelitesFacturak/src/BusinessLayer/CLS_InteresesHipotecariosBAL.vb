@@ -77,7 +77,7 @@ Public Class CLS_InteresesHipotecariosBAL
         l_TemplateRow.Coord_Y = 168
         l_TemplateRow.Description = "NOMBRE_EMPRESA"
         l_TemplateRow.FieldName = "NOMBRE_EMPRESA"
-        l_TemplateRow.FieldType = "I"
+        l_TemplateRow.FieldType = "C"
         l_TemplateRow.Documentation = "Nombre de la empresa según la constancia fiscal."
         l_TemplateRow.Hide = False
         ' This is the only field with a length other than 50 (300) and a width other than 112
@@ -190,7 +190,7 @@ Public Class CLS_InteresesHipotecariosBAL
         l_TemplateRow.Read_Only = False
         l_TemplateRow.TabIndex = 32
         l_TemplateRow.Width = 112
-        l_TemplateRow.DisplayFormat = "dd/MM/yyyy"
+        l_TemplateRow.DisplayFormat = String.Empty
         l_TemplateFieldCollection.Add(l_TemplateRow)
 
         Return l_TemplateFieldCollection
