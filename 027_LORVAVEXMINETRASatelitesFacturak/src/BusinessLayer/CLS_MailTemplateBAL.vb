@@ -126,7 +126,7 @@ Namespace BusinessLayer
         Public Function CheckFields() As Integer
             Try
                 Dim str_bookname As String = String.Format("{0}", CLS_MailTemplateDAO.BookName)
-                Dim mailDao As New CLS_MailTemplateDAO()
+                Dim mailDao As CLS_MailTemplateDAO = _DAO
 
                 Return mailDao.CheckFields()
             Catch ex As Exception
@@ -160,7 +160,7 @@ Namespace BusinessLayer
                 ' and TabIndex growing by 5 (0 ... 25), so tab order follows screen order. A new
                 ' field should continue both sequences.
                 TemplateFields = New CLS_Template_Field_Collection
-                TemplateField = New CLS_Template_Fields() With {.Coord_X = 5, .Coord_Y = 5, .Description = "Descripción del servidor SMTP que sera utilizado para realizar el envío de correo", .Documentation = "En este campo se especificará la descripción del servidor de correo electrónico SMTP que ha sido configurado en el servidor de correo de su empresa y que será utilizado para realizar el envío de los correos electrónicos por parte de la aplicación", .FieldName = "Host", .FieldType = "System.DateTime", .isMandatory = True, .Length = 20, .Letter = "ABC", .Read_Only = False, .SectionType = "E", .TabIndex = 0, .Width = 112}
+                TemplateField = New CLS_Template_Fields() With {.Coord_X = 5, .Coord_Y = 5, .Description = "Descripción del servidor SMTP que sera utilizado para realizar el envío de correo", .Documentation = "En este campo se especificará la descripción del servidor de correo electrónico SMTP que ha sido configurado en el servidor de correo de su empresa y que será utilizado para realizar el envío de los correos electrónicos por parte de la aplicación", .FieldName = "Host", .FieldType = "System.String", .isMandatory = True, .Length = 20, .Letter = "ABC", .Read_Only = False, .SectionType = "E", .TabIndex = 0, .Width = 112}
                 TemplateFields.Add(TemplateField)
                 TemplateField = New CLS_Template_Fields() With {.Coord_X = 5, .Coord_Y = 25, .Description = "Deberá incluirse aquí el Nombre Mostrado con el que se enviarán los correos electrónicos.	", .Documentation = "NombreMostrado", .FieldName = "NombreMostrado", .FieldType = "System.String", .isMandatory = True, .Length = 150, .Letter = String.Empty, .Read_Only = False, .SectionType = "E", .TabIndex = 5, .Width = 112}
                 TemplateFields.Add(TemplateField)
