@@ -32,7 +32,7 @@ Namespace BusinessLayer
             ' new field should continue these steps.
             Field1 = New CLS_Template_Fields() With {.Coord_X = 1050, .Coord_Y = 14, .Description = "secuencia", .FieldName = "secuencia", .FieldType = "System.String", .Hide = True, .Length = 50, .SectionType = "E", .Read_Only = False, .TabIndex = 0, .Width = 112}
             Collection.Add(Field1)
-            Field1 = New CLS_Template_Fields() With {.Coord_X = 1050, .Coord_Y = 38, .Description = "Tipo de operación", .FieldName = "tipo_operacion", .FieldType = "System.DateTime", .Hide = True, .Length = 50, .Letter = "ABC", .SectionType = "E", .Read_Only = False, .TabIndex = 4, .Width = 112}
+            Field1 = New CLS_Template_Fields() With {.Coord_X = 1050, .Coord_Y = 38, .Description = "Tipo de operación", .FieldName = "tipo_operacion", .FieldType = "System.String", .Hide = True, .Length = 50, .Letter = "ABC", .SectionType = "E", .Read_Only = False, .TabIndex = 4, .Width = 112}
             Collection.Add(Field1)
             Field1 = New CLS_Template_Fields() With {.Coord_X = 99, .Coord_Y = 45, .Description = "fecha", .FieldName = "fecha", .FieldType = "System.DateTime", .Documentation = "Fecha del forward", .Hide = False, .Length = 50, .Letter = "ABC", .SectionType = "E", .Read_Only = False, .TabIndex = 8, .Width = 112, .DisplayFormat = "Fecha"}
             Collection.Add(Field1)
