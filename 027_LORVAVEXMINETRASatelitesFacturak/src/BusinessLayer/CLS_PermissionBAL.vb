@@ -57,6 +57,7 @@ Public Class CLS_PermissionBAL
             lPermission.CreateSystemPermission(lNewSystemId, 22, "Ventas - Comprobante Electrónico de Retención (CER)", False)
             lPermission.CreateSystemPermission(lNewSystemId, 23, "Ventas - Invalidaciones", False)
             lPermission.CreateSystemPermission(lNewSystemId, 24, "Ventas - Nota Débito", False)
+            Return True
 
         Catch ex As Exception
             ' Only the original message goes into the new exception. The original exception is not
@@ -118,6 +119,7 @@ Public Class CLS_PermissionBAL
                 lPermission.CreateSystemPermission(lNewSystemId, 0, "Acceso a Valida.NET", False)
                 lPermission.CreateSystemPermission(lNewSystemId, 1, "Realizar actualización de credenciales en Valida", False)
                 lPermission.CreateSystemPermission(lNewSystemId, 2, "Compras - Invalidaciones (Comprobantes Electrónicos)", False)
+                Return True
             End If
         Catch ex As Exception
             Dim message As String = String.Format("Error al crear la asignación de permisos para Valida.NET: {0}.", ex.Message)
@@ -174,6 +176,7 @@ Public Class CLS_PermissionBAL
                 lPermission.CreateSystemPermission(lNewSystemId, 3, "Acceso a ver el documento escaneado desde Auditanet", True)
                 lPermission.CreateSystemPermission(lNewSystemId, 4, "Acceso a ver el documento escaneado desde una Factura en Facturak", True)
                 lPermission.CreateSystemPermission(lNewSystemId, 5, "Acceso a ver documentos escaneados desde el Monitor en Auditanet", False)
+                Return True
             End If
         Catch ex As Exception
             Dim message As String = String.Format("Error al crear la asignación de permisos para Guardata: {0}.", ex.Message)
@@ -234,6 +237,7 @@ Public Class CLS_PermissionBAL
                 lPermission.CreateSystemPermission(lNewSystemId, 4, "Configuración ADMIN Monitor", False)
                 lPermission.CreateSystemPermission(lNewSystemId, 5, "Eliminación de visto bueno liberado", True)
                 lPermission.CreateSystemPermission(lNewSystemId, 6, "Botón de Procesar visto bueno", True)
+                Return True
             End If
         Catch ex As Exception
             Dim message As String = String.Format("Error al crear la asignación de permisos para AuditaNet: {0}.", ex.Message)
