@@ -342,7 +342,7 @@ Public Class CLS_ReceivedComprobanteBAL
             ' ResultAdminEmail is the same value as ImportResultAdminTemplate.
             If emailTemplate Is Nothing OrElse emailTemplate.Id <= 0 Then
                 Dim objEmailTemplate As New CLS_EmailTemplateInfo With _
-                            {.Subject = String.Format("Resultado de importación {0}", Now.ToShortDateString()),
+                            {.Subject = "Resultado de importación",
                             .Name = "ResultAdminEmail",
                           .EmailSender = "reportes@notificaciones-cfdi.example",
                           .DisplayName = "Facturas Electrónicas"}
@@ -476,15 +476,16 @@ Public Class CLS_ReceivedComprobanteBAL
                 ' under TempPath.
                 sRptFilePath = IO.Path.Combine(gSystemConfig.TempDirectory, sRptFilePath)
                 Dim crReportDocument As New ReportDocument
+                Try
                 crReportDocument.Load(sRptFilePath)
                 crReportDocument.SetDataSource(reportDS)
                 myCfdBal.LoadQRCodeParameters(crReportDocument, comprobanteInfo)
 
 
                 Dim crDiskFileDestinationOptions As New DiskFileDestinationOptions()
-                ' File names have one-second resolution (yyyyMMddHHmmss), so two exports in the
-                ' same second target the same file and the later replaces the earlier.
-                Dim sFile As String = IO.Path.Combine(TempPath, String.Format("{0}.pdf", Format(Now, "yyyyMMddHHmmss")))
+                ' File names combine the time stamp (yyyyMMddHHmmss) with a unique suffix, so two
+                ' exports in the same second target different files.
+                Dim sFile As String = IO.Path.Combine(TempPath, String.Format("{0}_{1}.pdf", Format(Now, "yyyyMMddHHmmss"), Guid.NewGuid().ToString("N")))
                 crDiskFileDestinationOptions.DiskFileName = sFile
                 crReportDocument.ExportOptions.ExportDestinationType = ExportDestinationType.DiskFile
                 crReportDocument.ExportOptions.ExportFormatOptions = New PdfRtfWordFormatOptions()
@@ -494,6 +495,10 @@ Public Class CLS_ReceivedComprobanteBAL
                 crDiskFileDestinationOptions = Nothing
                 ' The PDF bytes are read back from disk after Export; the file stays in TempPath.
                 ImageBytes = CLS_FileAccess.GetFileAsByteArray(sFile)
+                Finally
+                    crReportDocument.Close()
+                    crReportDocument.Dispose()
+                End Try
             Else
                 Throw New Exception("No se ha especificado el RPT con el formato para PDF")
             End If
@@ -535,12 +540,13 @@ Public Class CLS_ReceivedComprobanteBAL
                 sRptFilePath = IO.Path.Combine(gSystemConfig.TempDirectory, sRptFilePath)
 
                 Dim crReportDocument As New ReportDocument
+                Try
                 crReportDocument.Load(sRptFilePath)
                 crReportDocument.SetDataSource(reportDS)
                 myCfdBal.LoadQRCodeParameters(crReportDocument, comprobanteInfo)
 
                 Dim crDiskFileDestinationOptions As New DiskFileDestinationOptions()
-                Dim sFile As String = IO.Path.Combine(TempPath, String.Format("{0}.pdf", Format(Now, "yyyyMMddHHmmss")))
+                Dim sFile As String = IO.Path.Combine(TempPath, String.Format("{0}_{1}.pdf", Format(Now, "yyyyMMddHHmmss"), Guid.NewGuid().ToString("N")))
                 crDiskFileDestinationOptions.DiskFileName = sFile
                 crReportDocument.ExportOptions.ExportDestinationType = ExportDestinationType.DiskFile
                 crReportDocument.ExportOptions.ExportFormatOptions = New PdfRtfWordFormatOptions()
@@ -549,6 +555,10 @@ Public Class CLS_ReceivedComprobanteBAL
                 crReportDocument.Export()
                 crDiskFileDestinationOptions = Nothing
                 ImageBytes = CLS_FileAccess.GetFileAsByteArray(sFile)
+                Finally
+                    crReportDocument.Close()
+                    crReportDocument.Dispose()
+                End Try
             Else
                 Throw New Exception("No se ha especificado el RPT con el formato para PDF")
             End If
@@ -1035,7 +1045,6 @@ Public Class CLS_ReceivedComprobanteBAL
             strSQL.AppendLine("ALTER TABLE " & headerTableName & "##VERSION ADD CustomsAdditionalInstructions Varchar(3100)")
             strSQL.AppendLine("ALTER TABLE " & headerTableName & "  ADD Custom_Bedel1 int NULL")
             strSQL.AppendLine("GO")
-            strSQL.AppendLine("ALTER TABLE " & headerTableName & "##VERSION ADD CustomsAdditionalInstructions Varchar(3100)")
             strSQL.AppendLine("ALTER TABLE " & headerTableName & "  ADD Custom_EstimatedPackaging int NULL")
             strSQL.AppendLine("GO")
             strSQL.AppendLine("ALTER TABLE " & headerTableName & "##VERSION  ADD Custom_Value varchar(50) NULL")
@@ -1383,7 +1392,7 @@ Public Class CLS_ReceivedComprobanteBAL
                 Next
 
                 Dim sPath As String = String.Concat(PROCNASA.Funciones.mod_path_(sDirectory), FileName, ".xlsx")
-                workbook.SaveAs(sPath, SpreadsheetGear.FileFormat.Excel8)
+                workbook.SaveAs(sPath, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
                 workbook.Close()
 
                 Return True
