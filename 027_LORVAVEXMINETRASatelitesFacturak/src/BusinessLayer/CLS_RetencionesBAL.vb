@@ -303,7 +303,7 @@ Public Class CLS_RetencionesBAL
                     Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                         CFDInfo = CfgCFD33.[InvoiceOneTimbrarCFDI](OperacionInfo, CFDInfo, configuracion, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion, PROCNASA.[GLOBAL].CONFIG.LicenseCode, PROCNASA.[GLOBAL].CONFIG.ProjectCode)
 
-                    Case CLS_GeneralConfigInfo.ePSECFDI.ProdigiaOAuth
+                    Case CLS_GeneralConfigInfo.ePSECFDI.prodigia, CLS_GeneralConfigInfo.ePSECFDI.ProdigiaOAuth
                         CFDInfo = CfgCFD33.[ProdigiaTimbrarCFDI](OperacionInfo, CFDInfo, configuracion, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion, PROCNASA.[GLOBAL].CONFIG.LicenseCode, PROCNASA.[GLOBAL].CONFIG.ProjectCode)
                 End Select
                 ' When no stamp object comes back, this block is skipped and the method falls
@@ -347,6 +347,9 @@ Public Class CLS_RetencionesBAL
                         Else
                             FoliosControlBAL.NotifyCantidadFolios(FoliosControlInfo, EstuderConfigurationInfo)
                         End If
+                    Else
+                        SqlCmd.RollBackTransaction()
+                        SqlCmd.Dispose()
                     End If
 
                     ' The returned CLS_ComprobanteInfo is empty, and success is signalled only by
@@ -371,6 +374,14 @@ Public Class CLS_RetencionesBAL
             End Try
 
         Catch ex As Exception
+            Try
+                If SqlCmd IsNot Nothing AndAlso SqlCmd.Transaction IsNot Nothing Then
+                    SqlCmd.RollBackTransaction()
+                    SqlCmd.Dispose()
+                End If
+            Catch
+                'Intencionalmente se ignora la excepción
+            End Try
             ' Every failure in this method, including the configuration and folio checks, reaches
             ' the caller as a new Exception built from mgErrorReadingXML with the original message
             ' and stack trace. The original exception is not kept as InnerException.
@@ -444,9 +455,9 @@ Public Class CLS_RetencionesBAL
                 Retencion.Periodo = New CFDLib.Entities.Retenciones.PeriodoEntity
                 With Retencion.Periodo
                     ' Null period values fall back to these fixed literals rather than to zero.
-                    .Ejerc = CInt(If(Ds.HeaderTable.Rows(0)("Ejerc") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("Ejerc"), 1))
+                    .Ejerc = CInt(If(Ds.HeaderTable.Rows(0)("Ejerc") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("Ejerc"), 2004))
                     .MesIni = CInt(If(Ds.HeaderTable.Rows(0)("MesIni") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("MesIni"), 1))
-                    .MesFin = CInt(If(Ds.HeaderTable.Rows(0)("MesFin") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("MesFin"), 2004))
+                    .MesFin = CInt(If(Ds.HeaderTable.Rows(0)("MesFin") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("MesFin"), 1))
                 End With
 
                 Retencion.Totales = New CFDLib.Entities.Retenciones.TotalesEntity
@@ -513,7 +524,7 @@ Public Class CLS_RetencionesBAL
                             .Version = CStr(If(Ds.HeaderTable.Rows(i)("Version") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("Version"), "3.0"))
                             ' Dividend data exists only when TipoSocDistrDiv has a value.
                             .DividOUtil = If(Ds.HeaderTable.Rows(i)("TipoSocDistrDiv") IsNot DBNull.Value, New CFDLib.Entities.Retenciones.Complemento.DividOUtilEntity() With {
-                                                                                .CveTipDivOUtil = CStr(Ds.HeaderTable.Rows(i)("CveTipDivOUtil")),
+                                                                                .CveTipDivOUtil = CStr(If(Ds.HeaderTable.Rows(i)("CveTipDivOUtil") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("CveTipDivOUtil"), String.Empty)),
                                                                                 .MontDivAcumExt = CDec(If(Ds.HeaderTable.Rows(i)("MontDivAcumExt") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("MontDivAcumExt"), Decimal.MinValue)),
                                                                                 .MontDivAcumNal = CDec(If(Ds.HeaderTable.Rows(i)("MontDivAcumNal") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("MontDivAcumNal"), Decimal.MinValue)),
                                                                                 .MontISRAcredNal = CDec(If(Ds.HeaderTable.Rows(i)("MontISRAcredNal") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("MontISRAcredNal"), Decimal.MinValue)),
