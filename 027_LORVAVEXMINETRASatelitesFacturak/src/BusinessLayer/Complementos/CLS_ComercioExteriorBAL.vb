@@ -726,7 +726,7 @@ Public Class CLS_ComercioExteriorBAL
                 NewFieldCollection.Add(objtemplatefield)
             End With
 
-            ' The receiver block runs from TabIndex 33 to 43. RFC and name are mandatory. Its
+            ' The receiver block runs from TabIndex 33 to 43. RFC and name are mandatory. Most of its
             ' Documentation texts read as issuer texts, while Description and FieldName carry the
             ' receiver labels.
             objtemplatefield = New CLS_Template_Fields
@@ -936,7 +936,7 @@ Public Class CLS_ComercioExteriorBAL
                 .SectionType = "E"
                 .TabIndex = 43
                 .Width = 112
-                .Documentation = "Emisor RFC"
+                .Documentation = "Receptor Nombre"
                 NewFieldCollection.Add(objtemplatefield)
             End With
 
