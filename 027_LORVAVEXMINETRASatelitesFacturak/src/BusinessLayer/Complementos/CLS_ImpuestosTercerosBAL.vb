@@ -85,7 +85,7 @@ Namespace BusinessLayer.Complementos
                     .Coord_Y = 40
                     .Description = "RFC"
                     .FieldName = "RFC"
-                    .FieldType = "MINETRA_NUMERICO"
+                    .FieldType = "MINETRA_TEXTO"
                     .Hide = False
                     .Length = 20
                     .isMandatory = True
