@@ -209,7 +209,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 6
                 .Width = 112
                 .Documentation = "<b>(Aircode: {).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -228,7 +228,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 7
                 .Width = 112
                 .Documentation = "<b>(Aircode: |).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -247,7 +247,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 8
                 .Width = 112
                 .Documentation = "<b>(Aircode: }).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -266,7 +266,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 9
                 .Width = 112
                 .Documentation = "<b>(Aircode: ~).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -285,7 +285,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 10
                 .Width = 112
                 .Documentation = "<b>(Aircode: Ç).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -304,7 +304,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 11
                 .Width = 112
                 .Documentation = "<b>(Aircode: ü).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -323,7 +323,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 12
                 .Width = 112
                 .Documentation = "<b>(Aircode: ç).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -342,7 +342,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 13
                 .Width = 112
                 .Documentation = "<b>(Aircode: »).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -361,7 +361,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 14
                 .Width = 112
                 .Documentation = "<b>(Aircode: ¿).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -381,7 +381,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 15
                 .Width = 112
                 .Documentation = "<b>(Aircode: ª).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -393,14 +393,14 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Coord_Y = 340
                 .Description = "RSadquiriente"
                 .FieldName = "RSadquiriente"
-                .FieldType = "Numerico"
+                .FieldType = "Texto"
                 .Hide = False
                 .Length = 5000
                 .isMandatory = False
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 16
                 .Width = 112
                 .Documentation = "<b>(Aircode: µ).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -409,17 +409,17 @@ Public Class CLS_PorCuentadeTercerosBAL
             Fields = New CLS_Template_Fields
             With Fields
                 .Coord_X = 5
-                .Coord_Y = 320
+                .Coord_Y = 360
                 .Description = "CURP del adquirente"
                 .FieldName = "CURP del adquirente"
-                .FieldType = "Numerico"
+                .FieldType = "Texto"
                 .Hide = False
                 .Length = 5000
                 .isMandatory = False
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 17
                 .Width = 112
                 .Documentation = "<b>(Aircode: µ).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -428,7 +428,7 @@ Public Class CLS_PorCuentadeTercerosBAL
             Fields = New CLS_Template_Fields
             With Fields
                 .Coord_X = 5
-                .Coord_Y = 340
+                .Coord_Y = 380
                 .Description = "ResidenciaFiscal"
                 .FieldName = "Residencia_Fiscal"
                 .FieldType = "Texto"
@@ -438,7 +438,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 18
                 .Width = 112
                 .Documentation = "<b>(Aircode: C8).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -447,7 +447,7 @@ Public Class CLS_PorCuentadeTercerosBAL
             Fields = New CLS_Template_Fields
             With Fields
                 .Coord_X = 5
-                .Coord_Y = 340
+                .Coord_Y = 400
                 .Description = "Residencia fiscal del adquiriente"
                 .FieldName = "ResidenciaFiscal"
                 .FieldType = "Texto"
@@ -457,7 +457,7 @@ Public Class CLS_PorCuentadeTercerosBAL
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 19
                 .Width = 112
                 .Documentation = "<b>(Aircode: C8).</b>"
                 TemplateDescriptionFields.Add(Fields)
@@ -466,20 +466,20 @@ Public Class CLS_PorCuentadeTercerosBAL
             Fields = New CLS_Template_Fields
             With Fields
                 .Coord_X = 5
-                .Coord_Y = 340
+                .Coord_Y = 420
                 .Description = "Numero de registro fiscal del adquiriente"
                 .FieldName = "NumRegIdTrib"
-                ' The only field using the "Bolean" type string. FieldType values are plain
+                ' Typed as text because the value is an identifier. FieldType values are plain
                 ' strings, so any spelling change alters the type name passed on with the
                 ' template.
-                .FieldType = "Bolean"
+                .FieldType = "Texto"
                 .Hide = False
                 .Length = 500
                 .isMandatory = False
                 .Letter = String.Empty
                 .Read_Only = False
                 .SectionType = "E"c
-                .TabIndex = 2
+                .TabIndex = 20
                 .Width = 112
                 .Documentation = "<b>(Aircode: cN8).</b>"
                 TemplateDescriptionFields.Add(Fields)
