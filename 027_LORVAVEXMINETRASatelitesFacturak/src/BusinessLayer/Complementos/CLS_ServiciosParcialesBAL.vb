@@ -322,7 +322,7 @@ Public Class CLS_ServiciosParcialesBAL
             _Template_Field.FieldName = "ImportePagadoEnElMonto"
             _Template_Field.FieldType = "string"
             _Template_Field.Hide = False
-            _Template_Field.Length = 2
+            _Template_Field.Length = 100
             _Template_Field.isMandatory = True
             _Template_Field.Letter = String.Empty
             _Template_Field.Read_Only = False
@@ -358,7 +358,7 @@ Public Class CLS_ServiciosParcialesBAL
             _Template_Field.Description = "XML"
             _Template_Field.Documentation = "Aquí se almacena el XML. Usado para poder hacer búsquedas masivas y hacer re-imprimibles los CFDIs hechos a través del sistema. (PENDIENTE que se descifre como se usa)."
             _Template_Field.FieldName = "XML"
-            _Template_Field.FieldType = "integer"
+            _Template_Field.FieldType = "string"
             ' This field is hidden and read-only, so users can't edit it. No Length is set, so it
             ' keeps whatever CLS_Template_Fields starts with.
             _Template_Field.Hide = True
