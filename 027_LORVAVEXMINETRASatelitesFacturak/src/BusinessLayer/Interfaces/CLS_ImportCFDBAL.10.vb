@@ -157,6 +157,7 @@ Namespace BusinessLayer.Interfaces
 
                     ' Payment data is looked up only for rows whose detail folio is not blank.
                     Dim _QueryFolio As String = itmRow.Item(Const_Campo_FolioDetalles).ToString().Trim()
+                    operacionInfo = Nothing
 
                     If Not String.IsNullOrEmpty(_QueryFolio) Then
 
@@ -192,7 +193,7 @@ Namespace BusinessLayer.Interfaces
                     ' A DBNull total or one that converts to False, such as zero, is written as a
                     ' plain 0 without the decimal format; any other value is parsed as Double and
                     ' formatted.
-                    sTemplate = sTemplate.Replace("[&STR_TOTAL]", CStr(IIf(Not IsDBNull(itmRow.Item(Const_Campo_SATComprobanteTotal)) AndAlso CBool(itmRow.Item(Const_Campo_SATComprobanteTotal)), Double.Parse(itmRow.Item(Const_Campo_SATComprobanteTotal).ToString()).ToString(Const_Decimal_Format_Default), 0)))
+                    sTemplate = sTemplate.Replace("[&STR_TOTAL]", CStr(If(Not IsDBNull(itmRow.Item(Const_Campo_SATComprobanteTotal)) AndAlso CBool(itmRow.Item(Const_Campo_SATComprobanteTotal)), CObj(Double.Parse(itmRow.Item(Const_Campo_SATComprobanteTotal).ToString()).ToString(Const_Decimal_Format_Default)), CObj(0))))
                     sTemplate = sTemplate.Replace("[&STR_EMISORRFC]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_Emisor_Rfc).ToString().Trim()))
                     sTemplate = sTemplate.Replace("[&STR_UUID]", WebUtility.HtmlEncode(itmRow.Item(Const_Campo_FolioDetalles).ToString().Trim()))
 
@@ -341,7 +342,7 @@ Namespace BusinessLayer.Interfaces
 
                         ' The total is not HTML-encoded because it is always a formatted number or
                         ' 0; zero or DBNull prints 0 without the decimal format.
-                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, IIf(Not IsDBNull(itmRow.Item(Const_Campo_SATComprobanteTotal)) AndAlso CBool(itmRow.Item(Const_Campo_SATComprobanteTotal)), Double.Parse(itmRow.Item(Const_Campo_SATComprobanteTotal).ToString()).ToString(Const_Decimal_Format_Default), 0)))
+                        HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, If(Not IsDBNull(itmRow.Item(Const_Campo_SATComprobanteTotal)) AndAlso CBool(itmRow.Item(Const_Campo_SATComprobanteTotal)), CObj(Double.Parse(itmRow.Item(Const_Campo_SATComprobanteTotal).ToString()).ToString(Const_Decimal_Format_Default)), CObj(0))))
 
                         '28/07/2015 se actualiza template para mostrar el serie documento
                         HTMLTemplate.AppendLine(String.Format(Const_DIV_DataRow_Bold, WebUtility.HtmlEncode(filename.ToString().Trim())))
