@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Xml
 Imports System.Windows.Forms
 Imports LORVAVEX.EVRERA.GLOBAL
@@ -37,7 +38,7 @@ Partial Public Class CLS_ImportCFDBAL
                         If (InStr(_noNode.Name.ToString().ToUpper(), "COMPLEMENTO") > 0) Then
                             If (_noNode.HasChildNodes) Then
                                 Dim _xmlNode As XmlNode
-                                For Each _xmlNode In _noNode.ChildNodes
+                                For Each _xmlNode In _noNode.ChildNodes.Cast(Of XmlNode)().ToList()
                                     If (InStr(_xmlNode.Name.ToString().ToUpper(), "TIMBREFISCALDIGITAL") > 0) Then
                                         _ret = True
                                     ElseIf (InStr(_xmlNode.Name.ToString().ToUpper(), "ACUSERECIBO") > 0 Or InStr(_xmlNode.Name.ToString().ToUpper(), "DONATARIAS") > 0) Then
@@ -48,15 +49,16 @@ Partial Public Class CLS_ImportCFDBAL
                             End If
                         ElseIf (InStr(_noNode.Name.ToString().ToUpper(), "CFDIRELACIONADOS") > 0 AndAlso _noNode.HasChildNodes) Then
                             Dim _xmlNode As XmlNode
-                            For Each _xmlNode In _noNode.ChildNodes
-                                If (InStr(_xmlNode.Name.ToString().ToUpper(), "CFDIRELACIONADO") > 0) Then
+                            For Each _xmlNode In _noNode.ChildNodes.Cast(Of XmlNode)().ToList()
+                                If (InStr(_xmlNode.Name.ToString().ToUpper(), "CFDIRELACIONADO") > 0 AndAlso _xmlNode.Attributes IsNot Nothing) Then
                                     Dim _attNode As XmlNode
-                                    For Each _attNode In _xmlNode.ChildNodes
-                                        ' ChildNodes holds child elements and text, not
-                                        ' attributes, so only a child node whose name contains
-                                        ' UUID matches here.
+                                    For Each _attNode In _xmlNode.Attributes
+                                        ' Attributes holds the element's attributes, so the
+                                        ' entry is removed when an attribute whose name contains
+                                        ' UUID is found.
                                         If (InStr(_attNode.Name.ToString().ToUpper(), "UUID") > 0) Then
                                             _noNode.RemoveChild(_xmlNode)
+                                            Exit For
                                         End If
                                     Next
                                 End If
@@ -106,9 +108,11 @@ Partial Public Class CLS_ImportCFDBAL
             Dim _row As DataRow
             For Each _row In ImportCFDXMLTable.Rows
                 Try
-                    ' Reset before any other step, because the catch block reads Inserted to
-                    ' decide whether to delete the files and where the row points.
-                    _row(CLS_ImportCFDXMLFields._Inserted) = False
+                    ' Default an unset Inserted before any other step, because the catch block
+                    ' reads Inserted to decide whether to delete the files and where the row points.
+                    If IsDBNull(_row(CLS_ImportCFDXMLFields._Inserted)) Then
+                        _row(CLS_ImportCFDXMLFields._Inserted) = False
+                    End If
                     ' The Position column is added on the first row that lacks it. Later rows in
                     ' the same table find it already there.
                     If (Not _row.Table.Columns.Contains(CLS_ImportCFDXMLFields._Position) = True) Then
