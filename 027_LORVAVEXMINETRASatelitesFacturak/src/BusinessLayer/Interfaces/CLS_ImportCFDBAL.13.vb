@@ -113,7 +113,7 @@ Namespace BusinessLayer.Interfaces
                     If OnlyValidateCustomer OrElse OnlyValidateCompany Then
                         IsOCNHRequired = IsEnabledValInternaNH()
                     End If
-                    Dim IsRetention As Boolean = CfdRow(ComprobanteExterno)
+                    Dim IsRetention As Boolean = Not String.IsNullOrWhiteSpace(CfdRow(ComprobanteExterno).ToString) AndAlso CfdRow(ComprobanteExterno)
                     If IsRetention Then
                         If IsOCNHRequired Then
                             If OnlyValidateCustomer OrElse OnlyValidateCompany Then
@@ -409,7 +409,7 @@ Namespace BusinessLayer.Interfaces
 
                             Dim KeywordResult As String
                             For Each kword In keywords
-                                KeywordResult = FindOCNHByKeyWord(pageTextInImage, kword)
+                                KeywordResult = FindOCNHByKeyWord(pageTextInImage, kword, Margin)
                                 If Not String.IsNullOrWhiteSpace(KeywordResult) Then
                                     Result.Add(KeywordResult)
                                     Exit For
@@ -497,7 +497,7 @@ Namespace BusinessLayer.Interfaces
                                 Exit For
                             End If
                         End If
-                        If Result.Length = 2 Then
+                        If Result.Length = 2 AndAlso Not IsNumeric(Result) Then
                             If Not Result.Substring(0, 2) = "NH" AndAlso Not Result.Substring(0, 1) = "H" Then
                                 Exit For
                             End If
