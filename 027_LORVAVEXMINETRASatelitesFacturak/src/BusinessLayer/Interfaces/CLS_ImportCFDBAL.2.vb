@@ -24,8 +24,8 @@ Namespace BusinessLayer.Interfaces
 		''' CLS_ImportCFDBAL.ImportCFDs
 		''' </remarks>
 		Public Function ImportCFDs() As Integer
-			' Any exception escaping this block is swallowed, so the call ends with Integer's
-			' default 0 and the running count is lost.
+			' Any exception escaping this block is written to the console and rethrown to
+			' the caller.
 			Try
 				Dim CFD_Imported As Integer = 0
 				If ImportCFDXMLTable Is Nothing Then
@@ -141,7 +141,9 @@ Namespace BusinessLayer.Interfaces
 					Next
 				End If
 				Return CFD_Imported
-			Catch
+			Catch ex As Exception
+				Console.WriteLine(String.Format("Error: {0}", ex.Message))
+				Throw
 			End Try
 		End Function
 
