@@ -121,7 +121,7 @@ Partial Public Class CLS_ImportCFDBAL
 
                         ' The file is read back through GetXMLString, and that text replaces
                         ' XMLNote1 before parsing. A load error message aborts stage 1.
-                        If Not String.IsNullOrEmpty(Row(ConstantsXML.XMLNote1).ToString().Trim()) AndAlso File.Exists(PathName) Then
+                        If File.Exists(PathName) Then
                             Row(ConstantsXML.XMLNote1) = CLS_Xml.GetXMLString(PathName, ErrorMessageLoad)
 
                             If Not String.IsNullOrEmpty(ErrorMessageLoad) Then
@@ -246,9 +246,9 @@ Partial Public Class CLS_ImportCFDBAL
                                                                              Row(ConstantsXML.UUIDCol).ToString().Trim())
                                     ' ExistEnSAT is set before the status is examined. Only the
                                     ' unrecognised status resets it; cancelled, in-process and
-                                    ' not-found leave it True. Cancelled and not-found do not
-                                    ' throw, so they add to Error_List without setting
-                                    ' ErrorStatus.
+                                    ' not-found leave it True. Not-found does not throw, so it
+                                    ' adds to Error_List without setting ErrorStatus; cancelled
+                                    ' sets ErrorStatus without throwing.
                                     ExistEnSAT = True
                                     If Not Row.Table.Columns.Contains(ConstantsXML.Campo_RFC_Estatus) Then
                                         Row.Table.Columns.Add(ConstantsXML.Campo_RFC_Estatus, GetType(Integer))
@@ -260,6 +260,7 @@ Partial Public Class CLS_ImportCFDBAL
 
                                             Row.Item(ConstantsXML.Error_List) &= ConstantsXML.ComprobanteCan
                                             Row.Item(ConstantsXML.Campo_RFC_Estatus) = 0
+                                            ErrorStatus = True
 
                                         Case ConstantsXML.EnProceso
 
@@ -469,9 +470,9 @@ Partial Public Class CLS_ImportCFDBAL
 
                     Try
 
-                        ' Invoices dated on or after 1 Jul 2012 fail stage 6 here, before the SAT
+                        ' CFD invoices dated on or after 1 Jul 2012 fail stage 6 here, before the SAT
                         ' load and the list checks run.
-                        If Fecha >= New DateTime(2012, 7, 1) AndAlso (TipoDeComprobante = ConstantsXML.TipoFactura Or TipoDeComprobante = ConstantsXML.TipoFacturaCFD) Then
+                        If Fecha >= New DateTime(2012, 7, 1) AndAlso TipoDeComprobante = ConstantsXML.TipoFacturaCFD Then
                             Throw New Exception(ConstantsXML.ErrorValid14)
                         End If
 
@@ -568,6 +569,7 @@ Partial Public Class CLS_ImportCFDBAL
                         End If
 
                     Catch ex As Exception
+                        ErrorStatus = True
                         SetVerificationStatus(Row, 6, False, String.Format(ConstantsXML.ErrorCrear, ex.Message))
                     End Try
 
