@@ -166,6 +166,7 @@ Namespace BusinessLayer.Interfaces
 
                     LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.MoveToDirectory(pathfile, folder)
                 End If
+                Return True
             Catch ex As Exception
                 Dim msg As String = String.Format(p.a(917218748), ex.Message)
                 Console.WriteLine(msg)
@@ -279,6 +280,7 @@ Namespace BusinessLayer.Interfaces
                 ' when ProcessedDirectory is empty and nothing was moved.
                 result = True
             Catch ex As Exception
+                Console.WriteLine(ex.ToString())
             End Try
             Return result
         End Function
@@ -417,9 +419,9 @@ Namespace BusinessLayer.Interfaces
                 End Select
 
 
-                ' From here the file name depends only on FileSufix. An existing file with that
-                ' name is reused as is, whatever version it was written for.
-                TFDName = String.Format(p.a(917222955), FileSufix)
+                ' From here the file name depends on Version and FileSufix. An existing file with
+                ' that name is reused as is.
+                TFDName = Version & "_" & String.Format(p.a(917222955), FileSufix)
 
                 FileName = Path.Combine(TempPath, TFDName)
 
