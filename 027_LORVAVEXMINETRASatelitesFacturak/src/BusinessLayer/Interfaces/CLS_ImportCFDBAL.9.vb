@@ -106,7 +106,7 @@ Partial Public Class CLS_ImportCFDBAL
                                     Dim AttachList As New List(Of String)
                                     For Each rowz As DataRow In ImportCFDXMLTable.Rows
                                         If Supplier = rowz(Na(765578816)).ToString().Trim() Then
-                                            Dim FacturaXML As DataTable = Me.GetXmlData(row(Na(765743433)).ToString())
+                                            Dim FacturaXML As DataTable = Me.GetXmlData(rowz(Na(765743433)).ToString())
 
                                             If MOD_General.gInterfaseBetaConfig Is Nothing Then
                                                 MOD_General.gInterfaseBetaConfig = New CLS_InterfaseBetaConfigBAL().LoadConfiguration()
@@ -196,7 +196,7 @@ Partial Public Class CLS_ImportCFDBAL
                                 Next
                                 Dim _EndUserSupplierRow As New EndUserSupplier
                                 Dim _ContactoInfoRow As CLS_ContactUserInfo = New CLS_ContactUserInfo()
-                                If Not IsDBNull(row(Na(765548691))) Then
+                                If Not String.IsNullOrEmpty(If(IsDBNull(row(Na(765548691))), String.Empty, row(Na(765548691)))) Then
                                     _ContactoInfoRow = _EndUserSupplierRow.GetContactInfoByClaveSupplier(CInt(row(Na(765548691)).ToString().Trim()))
                                 Else
                                     _ContactoInfoRow = Nothing
