@@ -203,8 +203,9 @@ Namespace BusinessLayer.Interfaces
                         If afilename.Length > 0 Then
                             For i As Integer = 0 To afilename.Length - 1
                                 filename = afilename(i)
-                                If filename.Length > 250 Then
-                                    ' Paths over 250 characters are cut to the first 150
+                                If filename.Length > 250 AndAlso filename.LastIndexOf(Path.DirectorySeparatorChar) < 149 Then
+                                    ' Paths over 250 characters whose folder part fits within the
+                                    ' first 150 characters are cut to the first 150
                                     ' characters plus the last 4, so a 300-character path becomes
                                     ' 154 characters. The file is renamed on disk only when that
                                     ' shorter name is free; otherwise the long path is used
@@ -248,8 +249,10 @@ Namespace BusinessLayer.Interfaces
                                         If NomArch.IndexOf(p.a(917002034)) >= 0 And NomArch.IndexOf(p.a(916994801)) >= 0 And NomArch.IndexOf(p.a(916994761)) >= 0 Then
                                             Dim aux As String = NomArch.Substring(NomArch.IndexOf(p.a(916994801)) + 1)
                                             aux = aux.Substring(aux.IndexOf(p.a(916994801)) + 1)
-                                            aux = aux.Substring(0, aux.IndexOf(p.a(916994761)))
-                                            nRow(p.a(917031127)) = aux
+                                            If aux.IndexOf(p.a(916994761)) >= 0 Then
+                                                aux = aux.Substring(0, aux.IndexOf(p.a(916994761)))
+                                                nRow(p.a(917031127)) = aux
+                                            End If
                                         End If
                                         Me.AsignarFolioCarpeta(nFileInfo, nRow)
                                         Me.ImportCFDXMLTable.Rows.Add(nRow)
