@@ -78,7 +78,7 @@ Namespace BusinessLayer.Interfaces
                 TemplateFields.Description = "Moneda"
                 TemplateFields.Documentation = "Clave del Tipo de moneda"
                 TemplateFields.FieldName = "CurrencyCode"
-                TemplateFields.FieldType = "Password"
+                TemplateFields.FieldType = "String"
                 TemplateFields.isMandatory = True
                 TemplateFields.Length = 50
                 TemplateFields.Letter = "K"
@@ -93,7 +93,7 @@ Namespace BusinessLayer.Interfaces
                 TemplateFields.Description = "Tipo Cambio"
                 TemplateFields.Documentation = "Clave de Cambio"
                 TemplateFields.FieldName = "ExchangeRate"
-                TemplateFields.FieldType = "Password"
+                TemplateFields.FieldType = "String"
                 TemplateFields.isMandatory = True
                 TemplateFields.Length = 50
                 TemplateFields.Letter = "W"
