@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces
@@ -11,9 +12,10 @@ Namespace BusinessLayer.Interfaces
         ''' and sort apply. The return value is the already closed writer.
         ''' </summary>
         Public Function CreateInterfazFileReport(Data As DataTable, fileName As String)
+            Dim fileWriter As StreamWriter = Nothing
             Try
                 ' An existing file with this name is overwritten.
-                Dim fileWriter As StreamWriter = New StreamWriter(fileName)
+                fileWriter = New StreamWriter(fileName)
                 For Each RowCliente As DataRowView In Data.DefaultView
                     Dim my_cadena As String
                     Dim tmp_cadena As StringBuilder = New StringBuilder
@@ -38,19 +40,19 @@ Namespace BusinessLayer.Interfaces
                     tmp_cadena.Append(",")
                     tmp_cadena.Append(IIf(IsDBNull(RowCliente("MetodoPago")), "N/A", RowCliente("MetodoPago").ToString.Replace(",", " ")))
                     tmp_cadena.Append(",")
-                    ' The next five values are written unchanged. A comma in any of them,
-                    ' including a decimal comma in Total under some cultures, adds a column.
-                    tmp_cadena.Append(RowCliente("FolioNumber").ToString)
+                    ' In the next five values commas also become spaces; Total is written
+                    ' with the invariant culture so it never carries a decimal comma.
+                    tmp_cadena.Append(RowCliente("FolioNumber").ToString.Replace(",", " "))
                     tmp_cadena.Append(",")
                     tmp_cadena.Append("Facturado")
                     tmp_cadena.Append(",")
-                    tmp_cadena.Append(RowCliente("Servicio").ToString)
+                    tmp_cadena.Append(RowCliente("Servicio").ToString.Replace(",", " "))
                     tmp_cadena.Append(",")
-                    tmp_cadena.Append(RowCliente("Total").ToString)
+                    tmp_cadena.Append(Convert.ToString(RowCliente("Total"), CultureInfo.InvariantCulture).Replace(",", " "))
                     tmp_cadena.Append(",")
-                    tmp_cadena.Append(RowCliente("TipoServicio").ToString)
+                    tmp_cadena.Append(RowCliente("TipoServicio").ToString.Replace(",", " "))
                     tmp_cadena.Append(",")
-                    tmp_cadena.Append(RowCliente("TipoUnidad").ToString)
+                    tmp_cadena.Append(RowCliente("TipoUnidad").ToString.Replace(",", " "))
                     tmp_cadena.Append(",")
                     tmp_cadena.Append(RowCliente("RFCEmisor").ToString.Replace(",", " "))
                     tmp_cadena.Append(",")
@@ -61,6 +63,7 @@ Namespace BusinessLayer.Interfaces
                 fileWriter.Close()
                 Return fileWriter
             Catch ex As Exception
+                If fileWriter IsNot Nothing Then fileWriter.Close()
                 Throw ex
             End Try
         End Function
