@@ -24,8 +24,9 @@ Public Class CLS_InterfazEvnerenBAL
     ''' header line. The StreamWriter is returned as Object after it has been closed.
     ''' </summary>
     Function CreateInterfazSapReport(ByVal Data As DataTable, ByVal fileName As String)
+        Dim w As IO.StreamWriter = Nothing
         Try
-            Dim w As New IO.StreamWriter(fileName)
+            w = New IO.StreamWriter(fileName)
 
             ' This sorts the caller's DefaultView, so the order stays after return. It throws if
             ' the table has no UUID column.
@@ -105,6 +106,7 @@ Public Class CLS_InterfazEvnerenBAL
             w.Close()
             Return w
         Catch ex As Exception
+            If w IsNot Nothing Then w.Close()
 
 
 
