@@ -19,8 +19,8 @@ Namespace BusinessLayer.Interfaces
                     Dim LastFileSource As String
                     ' Source folder is the output directory, then a four-digit year, a two-digit
                     ' month and the untrimmed series. For example, year 2024, month 3 and series
-                    ' "A" give "2024\03\A" under the output directory.
-                    Dim FileDirectory As String = String.Format("{0}{1}\{2}\{3}", mod_path_(gSystemConfig.OutputDirectory), Format(Year(ComprobanteInfo.InvoiceDate), "0000"), Format(Month(ComprobanteInfo.InvoiceDate), "00"), SerieInfo.Serie)
+                    ' "A" give "2024\03\A\" under the output directory.
+                    Dim FileDirectory As String = String.Format("{0}{1}\{2}\{3}\", mod_path_(gSystemConfig.OutputDirectory), Format(Year(ComprobanteInfo.InvoiceDate), "0000"), Format(Month(ComprobanteInfo.InvoiceDate), "00"), SerieInfo.Serie)
                     ' Base name of both files is the trimmed series followed by the folio, e.g. "
                     ' A" and 123 give "A123".
                     LastFileName = String.Format("{0}{1}", SerieInfo.Serie.Trim(), ComprobanteInfo.FolioNumber)
