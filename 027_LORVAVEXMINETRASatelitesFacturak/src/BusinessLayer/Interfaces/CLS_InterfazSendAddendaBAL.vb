@@ -69,9 +69,8 @@ Namespace BusinessLayer.Interfaces
                 ' Must run before NewRow on the next lines, because the row takes its columns from
                 ' ImportCFDXMLTable.
                 CLS_ImportCFDBAL.CreateImportCFDXMLTable()
-                ' This one row is created once and reused for every invoice. FacturadoEn,
-                ' FolioFiscal and XMLComprobante carry over between iterations unless they are
-                ' overwritten.
+                ' A fresh row is created again for each invoice below, so FacturadoEn,
+                ' FolioFiscal and XMLComprobante do not carry over between iterations.
                 liConnection = lcImportCFDBAL.ImportCFDXMLTable.NewRow()
 DoExecution:
                 VerifyInterfaseConnection()
@@ -120,6 +119,7 @@ DoExecution:
 
                         ' FacturadoEn must be set from the file name before LoadComprobante reads
                         ' it on the next lines.
+                        liConnection = lcImportCFDBAL.ImportCFDXMLTable.NewRow()
                         liConnection = SetConnectionFacturak(lcGenericOperationInfo.FacturakFileNameTXT, liConnection)
 
 
@@ -154,7 +154,7 @@ DoExecution:
                         lcGenericOperationInfo.FacturakProcesado = True
                         lcGenericOperationInfo.FacturakErrorMessage = String.Empty
 
-                        SetNewMensaje(lcInterfaseMsg, 888, False, String.Format("Termina de procesar Factura : {0} [{1}]", lsSourceSQL, IIf(InStr(lcCFDInfo.NumeroControl, ".") <> 0, " Se realiza Addenda", String.Empty)))
+                        SetNewMensaje(lcInterfaseMsg, 888, False, String.Format("Termina de procesar Factura : {0} [{1}]", lsSourceSQL, IIf(lcCFDInfo IsNot Nothing AndAlso InStr(lcCFDInfo.NumeroControl, ".") <> 0, " Se realiza Addenda", String.Empty)))
 
                     Catch lcEx As Exception
 
@@ -257,7 +257,7 @@ DoExecution:
                             lsResponse = lcService.RecibeCFD(pcCFDInfo.CFDXML)
                         End If
 
-                        ' An empty response saves nothing and throws nothing.
+                        ' An empty response saves nothing and fails the invoice.
                         If Not String.IsNullOrEmpty(lsResponse) Then        'La respuesta contiene un CFD
 
                             Dim lcReceptorResponse As XmlDocument = New XmlDocument
@@ -278,13 +278,15 @@ DoExecution:
                                 pcCFDInfo.ReceptorResponse = lsResponse.Trim()
                                 lcCFDBAL.Save(pcCFDInfo)
 
-                                Dim lcFault As XmlNode = lcReceptorResponse.DocumentElement.SelectSingleNode("//soapenv:Fault/faultstring")
+                                Dim lcFault As XmlNode = lcReceptorResponse.DocumentElement.SelectSingleNode("//*[local-name()='Fault']/faultstring")
                                 If lcFault IsNot Nothing AndAlso lcFault.InnerText.Any Then lsErrorMsg = lcFault.InnerText
                                 ' Throws even when no fault text was found, so any status other
                                 ' than success fails the invoice.
                                 Throw New Exception(lsErrorMsg)
                             End If
 
+                        Else
+                            Throw New Exception("No se recibio respuesta del servicio de addenda")
                         End If
 
                 End Select
@@ -301,8 +303,7 @@ DoExecution:
 
             ' Select Case True runs the first Case whose test is True. Contains is case-sensitive,
             ' so a name ending in ".txt" matches nothing, and a Nothing name throws. When nothing
-            ' matches, FacturadoEn keeps the value the reused row already held from the previous
-            ' invoice.
+            ' matches, FacturadoEn keeps the value the row already held.
             Select Case True
 
                 Case psSourceSQL.Contains("ERM.TXT")
