@@ -315,13 +315,13 @@ Public Class CLS_XMLNavisionBAL
                     opeDet.Cantidad = rowDetail("Cantidad")
                     opeDet.Descripcion = String.Format("{0} {1}", rowDetail("ClaveProducto"), rowDetail("Descripcion"))
                     opeDet.ValorUnitario = rowDetail("ValorUnitario")
-                    opeDet.Importe = rowDetail("ValorUnitario")
+                    opeDet.Importe = opeDet.Cantidad * opeDet.ValorUnitario
                     opeDet.Unidades = "Unidad"
                     operacion.Detalle.Add(opeDet)
 
                     operacion.Subtotal += opeDet.Importe
                     ' Tax stays 0, so TotalImporte equals Subtotal. For example, lines with
-                    ' ValorUnitario 100 and 50 give Subtotal 150 and TotalImporte 150.
+                    ' Cantidad 1 and ValorUnitario 100 and 50 give Subtotal 150 and TotalImporte 150.
                     operacion.TotalIva = 0
                 Next
             Else
