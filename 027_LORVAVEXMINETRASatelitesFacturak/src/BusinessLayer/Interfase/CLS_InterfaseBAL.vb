@@ -213,8 +213,8 @@ Public Class CLS_InterfaseBAL
             ' does not start a new record, and every value below is taken by its position in that
             ' single list.
             Dim Headers() As String = GetCSVHeaders(sr)
-            ' Files with fewer than 46 fields are rejected before any field is read.
-            If Headers.Length < 46 Then Throw New Exception(String.Format("La cantidad de columnas del archivo [{0}] no coincide con [{1}].", Headers.Length, 46))
+            ' Files with fewer than 53 fields are rejected before any field is read.
+            If Headers.Length < 53 Then Throw New Exception(String.Format("La cantidad de columnas del archivo [{0}] no coincide con [{1}].", Headers.Length, 53))
             Dim SucursalBal As New CLS_SucursalBAL
             Dim _ExpedidoEn As CLS_SurcursalInfo
 
@@ -363,7 +363,7 @@ Public Class CLS_InterfaseBAL
 
     Public Sub GetInfoDetailsFromFile(ByVal FileInfo As CLS_FileInfo) Implements IFacturakFilesInterfase.GetInfoDetailsFromFile
         Try
-            Dim srd As New System.IO.StreamReader(FileInfo.FileDetalle, System.Text.Encoding.Default)
+            Using srd As New System.IO.StreamReader(FileInfo.FileDetalle, System.Text.Encoding.Default)
             Dim line As String
             Dim Datos() As String
 
@@ -421,6 +421,7 @@ Public Class CLS_InterfaseBAL
 
 
             srd.Close()
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -432,7 +433,7 @@ Public Class CLS_InterfaseBAL
     ''' </summary>
     Public Sub GetInfoCCEFromFile(ByVal FileInfo As CLS_FileInfo) Implements IFacturakFilesInterfase.GetInfoCCEFromFile
         Try
-            Dim srd As New System.IO.StreamReader(FileInfo.FileCCE, System.Text.Encoding.Default)
+            Using srd As New System.IO.StreamReader(FileInfo.FileCCE, System.Text.Encoding.Default)
             Dim line As String
             Dim Datos() As String
 
@@ -461,8 +462,8 @@ Public Class CLS_InterfaseBAL
                             .Subdivision = Convert.ToInt32(Datos(8).Trim)
                         End If
                         .Observaciones = Datos(9).Trim
-                        .TipoCambioUSD = IIf(Not String.IsNullOrEmpty(Datos(10).Trim), Convert.ToDecimal(Datos(10).Trim), 0)
-                        .TotalUSD = IIf(Not String.IsNullOrEmpty(Datos(11).Trim), Convert.ToDecimal(Datos(11).Trim), 0)
+                        .TipoCambioUSD = If(Not String.IsNullOrEmpty(Datos(10).Trim), Convert.ToDecimal(Datos(10).Trim), 0D)
+                        .TotalUSD = If(Not String.IsNullOrEmpty(Datos(11).Trim), Convert.ToDecimal(Datos(11).Trim), 0D)
 
                         'emisor
                         .Emisor = New CLS_Emisor
@@ -498,7 +499,7 @@ Public Class CLS_InterfaseBAL
                         ' Goods start at field 31 and take 12 fields each, of which the first 10
                         ' are read. With 43 fields there is one item, at 31 to 40.
                         Dim indice As Integer = 31
-                        While Datos.Count >= indice + 1
+                        While Datos.Count >= indice + 10
                             Dim mercancia As New CLS_Mercancia
                             mercancia.NoIdentificacion = Datos(indice).Trim
                             mercancia.FraccionArancelaria = Datos(indice + 1).Trim
@@ -525,6 +526,7 @@ Public Class CLS_InterfaseBAL
             End If
 
             srd.Close()
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -638,7 +640,7 @@ Public Class CLS_InterfaseBAL
 
                 ' To move a file or folder to a new location:
                 If _sourceFile.Trim <> _destinationFile.Trim Then
-                    System.IO.File.Replace(_sourceFile, _destinationFile, _destinationFile & "\", True)
+                    System.IO.File.Replace(_sourceFile, _destinationFile, _destinationBackupFile, True)
                 End If
 
             End If
