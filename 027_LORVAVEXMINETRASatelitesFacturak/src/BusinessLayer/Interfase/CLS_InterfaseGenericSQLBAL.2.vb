@@ -139,7 +139,7 @@ Namespace BusinessLayer.Interfase
 
                             End If
                         End If
-                        Result = False
+                        Result = True
 
                     End If ' Existe el doc
 
