@@ -173,7 +173,7 @@ Namespace BusinessLayer.Interfase
 
                             Else
                                 ' sin config multiempresa.
-                                If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
+                                If ListConfig.Exists(Function(c) c.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak) Then
                                     ListOfErrores = New List(Of String)
                                     ListOfErrores.Add((GenericDataN.Item("Usuario").ToString))
                                     ListOfErrores.Add(String.Empty)
@@ -384,12 +384,10 @@ Namespace BusinessLayer.Interfase
                                 Dim Row() As DataRow
 
                                 For Cont As Integer = 0 To GenericOperacion.Detalle.Count - 1
-                                    ' The key goes into the filter without quotes, so
-                                    ' DataTable.Select parses it as an expression. A numeric clave
-                                    ' compares as a number; a clave with letters is read as a
-                                    ' column name and Select raises. This call sits outside the
-                                    ' inner Try, so that error reaches the row handler.
-                                    Row = Productos.Select(String.Concat("clave = ", GenericOperacion.Detalle(Cont).Identificacion.ToString, " "))
+                                    ' The key goes into the filter as a quoted string literal,
+                                    ' with single quotes doubled. This call sits outside the
+                                    ' inner Try, so a Select error reaches the row handler.
+                                    Row = Productos.Select(String.Concat("clave = '", GenericOperacion.Detalle(Cont).Identificacion.ToString.Replace("'", "''"), "' "))
                                     If Not IsNothing(Row) AndAlso Row.Length > 0 Then
                                         Dim ProductoId As Integer = CInt(Row(0)("ProductoId"))
                                         Try
@@ -565,12 +563,12 @@ Namespace BusinessLayer.Interfase
                                         If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
                                             ListOfErrores = New List(Of String)
                                             ListOfErrores.Add(GenericDataN.Item("Usuario").ToString)
-                                            ListOfErrores.Add(GenericComprobante.UUID)
-                                            ListOfErrores.Add(GenericComprobante.FolioSeries)
-                                            ListOfErrores.Add(GenericComprobante.FolioNumber)
+                                            ListOfErrores.Add(String.Empty)
+                                            ListOfErrores.Add(operacionGenerica.Serie.Serie)
+                                            ListOfErrores.Add(GenericDataN.Item("NoControl").ToString)
                                             ListOfErrores.Add("GENERACION")
                                             ListOfErrores.Add(String.Format("{0}{1}", "Desc. del error", "DOCUMENTO GENERADO CORRECTAMENTE."))
-                                            ListOfErrores.Add(GenericComprobante.FechaTimbrado.ToString("yyyy-MM-dd HH:mm"))
+                                            ListOfErrores.Add(String.Empty)
                                             ExecuteFeedBackProcess(Nothing, Nothing, ListOfErrores)
                                         End If
                                         Continue For
@@ -623,7 +621,7 @@ Namespace BusinessLayer.Interfase
                                     GenericComprobaBAL.SendByMail3(GenericComprobante, GenericOperacion, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota, gSystemConfig.PrinterNameNotas, String.Empty, ArchivoTXT, GenericDataN.Item("Usuario").ToString)
 
                                 Case Else
-                                    GenericComprobaBAL.SendByMail3(GenericComprobante, GenericOperacion, True, True, CStr(gSystemConfig.AutomaticSendToPrinterFactura), String.Empty, ArchivoTXT, GenericDataN.Item("Usuario").ToString)
+                                    GenericComprobaBAL.SendByMail3(GenericComprobante, GenericOperacion, True, True, gSystemConfig.PrinterNameFacturas, String.Empty, ArchivoTXT, GenericDataN.Item("Usuario").ToString)
 
                             End Select
                             SetNewMensaje(GenericBitacora, 3, True, "Enviando por mail ¡termine Ulo¡.")
@@ -968,9 +966,9 @@ Namespace BusinessLayer.Interfase
 
                                             If dt_FolioSerie IsNot Nothing AndAlso dt_FolioSerie.Rows.Count > 0 Then
                                                 For Each Data As DataRow In dt_FolioSerie.Rows
-                                                    ' Same unquoted filter as for invoices: cve_prod
-                                                    ' must read as a numeric literal for Select to run.
-                                                    Row = ProductosTabla.Select(String.Concat("clave = ", CStr(Data.Item("cve_prod")), " "))
+                                                    ' Same quoted filter as for invoices: cve_prod
+                                                    ' goes in as a string literal.
+                                                    Row = ProductosTabla.Select(String.Concat("clave = '", CStr(Data.Item("cve_prod")).Replace("'", "''"), "' "))
                                                     If Not IsNothing(Row) AndAlso Row.Length > 0 Then
                                                         CreateCuentaContable("P", CInt(Data.Item("IdDraroTro")))
                                                     End If
@@ -1045,6 +1043,7 @@ Namespace BusinessLayer.Interfase
                                                 operacionGenerica.NumeroOrden += IIf(String.IsNullOrEmpty(operacionGenerica.NumeroOrden), listResidenciaFiscal.Item(8),
                                                                              String.Concat(", ", listResidenciaFiscal.Item(8)))
                                             End If
+                                            counter += 1
                                         Else ' FACTURA TIMBRADA MAS TARDE.
 
                                             listResidenciaFiscal = GetIdFacturaNumCteAndImpAntecByControl(documento.NoControl, CStr(serieInfoPago.BookId), serieInfoPago.Serie, cachedProjectID)
