@@ -392,10 +392,10 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
                     ' The seven entries follow the order CreateFileCodTerra receives them: file
                     ' name, empty, serie, folio, user, export message with date and time, empty.
-                    ' SQLOperacionInfo.Serie must already be set, or building this list throws.
+                    ' The serie entry is the FolioSerie that was looked up.
                     Dim vListStr As New List(Of String) From {SQLOperacionInfo.FacturakFileNameTXT, _
                                                               String.Empty, _
-                                                              SQLOperacionInfo.Serie.Serie, _
+                                                              SQLOperacionInfo.FolioSerie, _
                                                               SQLOperacionInfo.FacturakFolio, _
                                                               Environment.UserName, _
                                                               String.Format("Factura Exportada en {0} {1}", Now.ToShortDateString(), Now.ToShortTimeString()), _
