@@ -150,11 +150,11 @@ Namespace BusinessLayer.Interfase
                     If bookTest.dtEnc Is Nothing OrElse bookTest.dtEnc.Rows.Count <= 0 Then
                         Throw New Exception("ERROR: No se pudo recuperar el id de la poliza para la alta en Ebook.")
                     End If
-                    ' CStr throws on a DBNull column. So all three of these columns must hold a
-                    ' value in row 0, even when the selected origin uses only one of them.
-                    Dim m_ValorCTaCompraPoliza As String = CStr(bookTest.dtEnc.Rows(0)(CLS_DAO_Definition.STR_ETIQUETA_DEFAULT_CTA_POLIZA))
-                    Dim valueProveedor As String = CStr(bookTest.dtEnc.Rows(0)(CLS_DAO_Definition.PROVEEDOR_RFC_FACTURA_COMPRA))
-                    Dim valueCuentaProveedor As String = CStr(bookTest.dtEnc.Rows(0)(CLS_DAO_Definition.CTA_CONTABLE_PROVEEDOR_FACT_COM))
+                    ' A DBNull column reads as an empty string. Only the column used by the selected
+                    ' origin must hold a value in row 0.
+                    Dim m_ValorCTaCompraPoliza As String = bookTest.dtEnc.Rows(0)(CLS_DAO_Definition.STR_ETIQUETA_DEFAULT_CTA_POLIZA).ToString
+                    Dim valueProveedor As String = bookTest.dtEnc.Rows(0)(CLS_DAO_Definition.PROVEEDOR_RFC_FACTURA_COMPRA).ToString
+                    Dim valueCuentaProveedor As String = bookTest.dtEnc.Rows(0)(CLS_DAO_Definition.CTA_CONTABLE_PROVEEDOR_FACT_COM).ToString
                     Dim tipoPoliza As String = String.Empty
                     Dim tipoCargo As String = String.Empty
                     Dim tipoAbono As String = String.Empty
@@ -321,9 +321,9 @@ Namespace BusinessLayer.Interfase
                             If Not String.IsNullOrWhiteSpace(Cliente.CveCtaContable) Then
                                 tieneCuentaContable = True
                             End If
-                            ' IIf evaluates both format calls whatever the condition. So the
-                            ' account key is read even when the client has none.
-                            .Descripcion = IIf(tieneCuentaContable, String.Format("Registro de Cliente: {1}, Cuenta Contable: {0}", Cliente.CveCtaContable.ToString.Trim, OperacionInfo.Receptor.RazonSocial), String.Format("Registro de Cliente: {0}", OperacionInfo.Receptor.RazonSocial))
+                            ' If evaluates only the chosen format call. So the account key is read
+                            ' only when the client has one.
+                            .Descripcion = If(tieneCuentaContable, String.Format("Registro de Cliente: {1}, Cuenta Contable: {0}", Cliente.CveCtaContable.ToString.Trim, OperacionInfo.Receptor.RazonSocial), String.Format("Registro de Cliente: {0}", OperacionInfo.Receptor.RazonSocial))
                         Case "REGISTRO_PRODUCTO"
                             Dim productoBAL As New CLS_ProductoBAL
                             ' Position picks the invoice detail line and defaults to the first
