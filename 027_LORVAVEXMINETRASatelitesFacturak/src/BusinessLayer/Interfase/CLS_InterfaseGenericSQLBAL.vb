@@ -188,8 +188,8 @@ Namespace BusinessLayer.Interfase
                             Dim productosSinCuenta As DataTable = Nothing
                             ' Under Anexo_20, each detail line whose Identificacion appears among
                             ' the products without an account gets a sales account. The account
-                            ' comes from the first matching row. Failures are swallowed without
-                            ' logging.
+                            ' comes from the first matching row. Failures are written to the
+                            ' event log and do not stop the invoice.
                             If oOperacion.Detalle.Count > 0 AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Anexo_20 Then
                                 productosSinCuenta = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta
                                 For i As Integer = 0 To oOperacion.Detalle.Count - 1
@@ -201,6 +201,7 @@ Namespace BusinessLayer.Interfase
                                             CreateCuentaContable(tipoCuenta, cuenta)
                                             bitity.Save(FillBitacoraObject(oOperacion, REGISTRO_CONTABLE_VENTA, i))
                                         Catch ex As Exception
+                                            CLS_EventLog.WriteToEventLog(ex.Message)
                                         End Try
                                     End If
                                 Next
@@ -252,10 +253,11 @@ Namespace BusinessLayer.Interfase
                             ' Retry loop for stamping. attempts starts at 1 and grows by one per
                             ' failure, so with Attemps = 3 the body runs at most three times, with
                             ' a 5 second pause between tries. When Attemps is 0 or 1 there is a
-                            ' single try. Each retry repeats every step inside the Try, including
-                            ' stamping and the accounting entries, so anything added there runs
-                            ' again on a retry.
+                            ' single try. Each retry repeats every step inside the Try except
+                            ' stamping, which runs only until it succeeds once, so anything else
+                            ' added there runs again on a retry.
                             Dim totalAttempts As Integer = gSystemConfig.Attemps
+                            Dim Timbrado As Boolean = False
                             Dim attempts As Integer = 1
                             Dim Generated As Object = False
                             While Not Generated
@@ -266,6 +268,7 @@ Namespace BusinessLayer.Interfase
                                     ' complement linked to its UUID is cancelled and posted too.
                                     If InteGenOpera.Estatus <> ESTATUSIGNORADO Then
                                         Dim addenda = GetAddendaToOperacion(oOperacion)
+                                        If Not Timbrado Then
                                         Try
                                             oComprobante = operacionBAL.CreateCfdWithLorvavexLibrary2(oOperacion, addenda)
                                         Catch ex As Exception
@@ -280,6 +283,8 @@ Namespace BusinessLayer.Interfase
                                                 Throw New Exception(ex.Message)
                                             End If
                                         End Try
+                                        Timbrado = True
+                                        End If
 
 
                                         Generated = oOperacion.IsGenerated
@@ -419,7 +424,7 @@ Namespace BusinessLayer.Interfase
                                         End If
                                         comprobanteBAL.SendByMail3(oComprobante, oOperacion, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota, gSystemConfig.PrinterNameNotas, String.Empty, String.Empty, String.Empty)
                                     Case Else
-                                        comprobanteBAL.SendByMail3(oComprobante, oOperacion, True, True, gSystemConfig.AutomaticSendToPrinterFactura, String.Empty, String.Empty, String.Empty)
+                                        comprobanteBAL.SendByMail3(oComprobante, oOperacion, True, True, gSystemConfig.PrinterNameFacturas, String.Empty, String.Empty, String.Empty)
                                 End Select
                                 SetNewMensaje(rowBitacora, 3, True, "Enviar vía MAIL o Imprimir el documento - Ok" & vbCrLf)
 
@@ -483,7 +488,7 @@ Namespace BusinessLayer.Interfase
                     ' this point.
                     If gGeneralConfig Is Nothing Then gGeneralConfig = (New CLS_GeneralConfigBAL With {.ConnectionString = GenericSQLConnectionString}).LoadGeneralConfiguracion()
                     ' These three flags are declared once per pass, not once per payment row.
-                    ' Their values carry over to later rows of the same pass. At 915 they decide
+                    ' They are reset at the start of each payment row. At 915 they decide
                     ' whether a failed payment is saved as a pre-payment.
                     Dim bCrearPago As Boolean = False
                     Dim cxcGeneraPagoSinTim As Boolean = False
@@ -512,6 +517,10 @@ Namespace BusinessLayer.Interfase
 
                             Dim oOperacion As New CLS_OperacionInfo
                             Dim IdOperacion As Integer = 0
+                            bCrearPago = False
+                            cxcGeneraPagoSinTim = False
+                            UUIDPagoError = String.Empty
+                            FacturakTXTFileNamePago = String.Empty
                             Try
                                 'Se valida el estatus de la solicitud de Pago mientras tenga aplicado o cancelado no se timbra 
                                 If IsDBNull(rowDGF_Header(HDR_PAGO.Estatus)) OrElse rowDGF_Header(HDR_PAGO.Estatus) <> "Solicitado" Then
@@ -548,7 +557,7 @@ Namespace BusinessLayer.Interfase
                                     InteGenOpera.FechaFactura = CDate(oPago.FechaPago)
                                     InteGenOpera.NumeroControl = IIf(Not IsDBNull(rowDGF_Header(HDR_PAGO.NoControl)), rowDGF_Header(HDR_PAGO.NoControl).ToString.Trim, String.Empty)
                                     InteGenOpera.FolioSerie = serieName
-                                    InteGenOpera.esEditable = If(IsDBNull(rowDGF_Header(HDR_PAGO.esEditable)) Or rowDGF_Header(HDR_PAGO.esEditable) = False, False, True)
+                                    InteGenOpera.esEditable = If(IsDBNull(rowDGF_Header(HDR_PAGO.esEditable)) OrElse rowDGF_Header(HDR_PAGO.esEditable) = False, False, True)
 
                                     rowBitacora = SetNewMensaje(InteGenOpera, 0, False, "PAG")
                                     generalPagoSQLInterfase.FacturakConnectionString = FacturakConnectionString
@@ -637,8 +646,9 @@ Namespace BusinessLayer.Interfase
                                         Dim gSucursal As String = New CLS_GenericSQLInterfaseDAO(GenericSQLConnectionString).GetObservacionesFromPagoDetalle(oPago.Id)
                                         If Not String.IsNullOrEmpty(gSucursal) Then
                                             gSucursal = gSucursal.Substring(7, 6)
-                                            oCliente = clienteBal.GetClienteByClave(gSucursal)
-                                            If Not oCliente Is Nothing Then
+                                            Dim oClienteSucursal As CLS_ClienteInfo = clienteBal.GetClienteByClave(gSucursal)
+                                            If Not oClienteSucursal Is Nothing Then
+                                                oCliente = oClienteSucursal
                                                 InteGenOpera.Receptor.Email = oCliente.Email
                                                 strEmail = InteGenOpera.Receptor.Email
                                             End If
@@ -861,7 +871,7 @@ Namespace BusinessLayer.Interfase
                                             MailTo += If(Not String.IsNullOrEmpty(strEmail), strEmail, String.Empty)
                                             ' strEmail "a@x" with DefaultMail "d@x" gives
                                             ' "a@x,d@x". An empty strEmail gives "d@x".
-                                            MailTo = If(String.Compare(MailTo, gSystemConfig.DefaultMail) <> 0, $"{MailTo}{If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(MailTo), $",{gSystemConfig.DefaultMail}", gSystemConfig.DefaultMail), String.Empty)}", String.Empty)
+                                            MailTo = If(String.Compare(MailTo, gSystemConfig.DefaultMail) <> 0, $"{MailTo}{If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(MailTo), $",{gSystemConfig.DefaultMail}", gSystemConfig.DefaultMail), String.Empty)}", MailTo)
 
                                             ' Mail or print failures are swallowed, and the
                                             ' payment still counts as processed.
@@ -890,7 +900,7 @@ Namespace BusinessLayer.Interfase
                                         bitacora.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Error, ex.Message)
                                     End Try
 
-                                    SetNewMensaje(rowBitacora, 888, False, $"Solicitud de Pago Actualizada: {0}")
+                                    SetNewMensaje(rowBitacora, 888, False, $"Solicitud de Pago Actualizada: {InteGenOpera.Id}")
                                 Else
                                     'Cancelar
 
@@ -909,6 +919,7 @@ Namespace BusinessLayer.Interfase
                                     InteGenOpera.Serie.Serie = seriePol.Serie
                                     InteGenOpera.NumeroControl = rowDGF_Header(HDR_PAGO.NoControl).ToString.Trim
                                     InteGenOpera.FacturakFileNameTXT = IIf(Not IsDBNull(rowDGF_Header(HDR_PAGO.ArchivoTXT)), rowDGF_Header(HDR_PAGO.ArchivoTXT), String.Empty)
+                                    FacturakTXTFileNamePago = InteGenOpera.FacturakFileNameTXT
 
                                     rowBitacora = SetNewMensaje(InteGenOpera, 0, False, "PAG")
 
@@ -974,7 +985,7 @@ Namespace BusinessLayer.Interfase
 
 
                                                 oPago = GenericSQLInterfase.GetGenericSQLOperationPago(oPago)
-                                                If InteGenOpera.IDCliente = 0 Then
+                                                If oPago.IDCliente = 0 Then
                                                     oCliente = clienteBal.GetClienteByRfc(oPago.RFC)
                                                     If oCliente IsNot Nothing Then
                                                         IdProspecto = oCliente.Id
