@@ -206,7 +206,7 @@ Namespace BusinessLayer.Procesos.Aldevia
                     For Each row In dtDet.Rows
                         ' Scaling every detail amount by the same factor spreads the posted amount
                         ' over the concepts in the same proportions as the full document.
-                        importe = IIf(IsDBNull(row.Item(ePayRecDetInfo.ImporteMovto)), 0, row.Item(ePayRecDetInfo.ImporteMovto) * FactorProporcional)
+                        importe = If(IsDBNull(row.Item(ePayRecDetInfo.ImporteMovto)), 0, row.Item(ePayRecDetInfo.ImporteMovto) * FactorProporcional)
                         ' From here on the concept key is the detail row's product code, not the
                         ' header service.
                         CveConceptoServicio = row.Item(ePayRecDetInfo.CveProducto).ToString.Trim
@@ -222,8 +222,8 @@ Namespace BusinessLayer.Procesos.Aldevia
                         ' Every detail product must exist in the billing concept catalog. Rows(0)
                         ' throws otherwise, the exception propagates, and no entries are returned
                         ' for the document.
-                        Dim CveCtaIngresos As String = Bookds.HeaderTable.Rows(0)(eProductosInfo.CveCtaIng)
-                        Dim DeptoServicio As String = Bookds.HeaderTable.Rows(0)(eProductosInfo.CveAux)
+                        Dim CveCtaIngresos As String = Bookds.HeaderTable.Rows(0)(eProductosInfo.CveCtaIng).ToString
+                        Dim DeptoServicio As String = Bookds.HeaderTable.Rows(0)(eProductosInfo.CveAux).ToString
 
                         CveCtaIngresos = CveCtaIngresos.ToString.Trim
                         If Depto.ToString.Trim = String.Empty Then Depto = ObtenDeptoVacio(SerieReferencia)
@@ -388,7 +388,7 @@ Namespace BusinessLayer.Procesos.Aldevia
 
                 If Not String.IsNullOrWhiteSpace(Estatus) AndAlso Estatus = eEstatusDocto.CCP Then
                     polizainfo.ReferenciaMovto = My.Resources.LNRes._7924_Pago_Facturas & SerieReferencia & Referenciafin & If(Not String.IsNullOrWhiteSpace(TotalAPagar), TotalAPagar, String.Empty)
-                Else
+                ElseIf Estatus <> eEstatusDocto.Cancelado Then
                     polizainfo.ReferenciaMovto = If(Estatus = eEstatusDocto.Plazo, My.Resources.LNRes._7790_Anticipo_FPUE_FOLIO & SerieReferencia & Referenciafin & If(Not String.IsNullOrWhiteSpace(TotalAPagar), TotalAPagar, String.Empty), My.Resources.LNRes._7924_Pago_Facturas & SerieReferencia & Referenciafin & If(Not String.IsNullOrWhiteSpace(TotalAPagar), TotalAPagar, String.Empty))
                 End If
 
@@ -502,7 +502,7 @@ Namespace BusinessLayer.Procesos.Aldevia
 
                 If Not String.IsNullOrWhiteSpace(Estatus) AndAlso Estatus = eEstatusDocto.CCP Then
                     polizainfo.ReferenciaMovto = My.Resources.LNRes._7924_Pago_Facturas & SerieReferencia & Referenciafin & If(Not String.IsNullOrWhiteSpace(TotalAPagar), TotalAPagar, String.Empty)
-                Else
+                ElseIf Estatus <> eEstatusDocto.Cancelado Then
                     polizainfo.ReferenciaMovto = If(Estatus = eEstatusDocto.Plazo, My.Resources.LNRes._7790_Anticipo_FPUE_FOLIO & SerieReferencia & Referenciafin & If(Not String.IsNullOrWhiteSpace(TotalAPagar), TotalAPagar, String.Empty), My.Resources.LNRes._7924_Pago_Facturas & SerieReferencia & Referenciafin & If(Not String.IsNullOrWhiteSpace(TotalAPagar), TotalAPagar, String.Empty))
                 End If
 
