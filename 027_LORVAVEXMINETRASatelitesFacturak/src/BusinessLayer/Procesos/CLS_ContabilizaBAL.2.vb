@@ -107,8 +107,8 @@ Namespace BusinessLayer.Procesos
                 'Se salva la poliza
                 Dim IdPolizaField As String = New CLS_PolizaBAL("POLIZAS") With {.ConnectionString = ConnectionString}.Save(PolizasList, Nothing)
                 Dim FolioPolizaField As String = IIf(String.IsNullOrEmpty(IdPolizaField), RowNotaDeCredito("CFD_CVE_DOC"), IdPolizaField)
-                If (StatusNotaCredito = "C") Then
-                    'se guarda el numero de póliza en la cancelación de la factura (solo cuando se tataá de la cancelación)
+                If (StatusNotaCredito = "N") Then
+                    'se guarda el numero de póliza en la nota de crédito (solo cuando se trata de una nota nueva)
                     NotaBookDocument.dtEnc.Rows(0)("POLR_NUMERO") = FolioPoliza
                     ' This save happens after the voucher is stored. If it fails, the voucher
                     ' stays saved and only the wrapped exception reports it.
