@@ -126,7 +126,7 @@ Partial Public Class CLS_ContabilizaBAL
                 ' The first pass registers every product code that is missing. The second pass
                 ' queries again so the products just saved are found.
                 For Each rowFactura In FacturaBookDocument.dtDet.Rows
-                    CveProducto = rowFactura("CFD_NoIdentificacion")
+                    CveProducto = If(IsDBNull(rowFactura("CFD_NoIdentificacion")), String.Empty, rowFactura("CFD_NoIdentificacion").ToString)
                     DatosDs = New CLS_BookDataset("CF_Proc_CuentaConceptoProd", String.Format("Code = '{0}'", CveProducto.Replace("'", "''")))
                     If DatosDs.HeaderTable IsNot Nothing AndAlso DatosDs.HeaderTable.Rows.Count > 0 Then
                         DatosCveCtaContble = DatosDs.HeaderTable.Rows(0)("CveCtaContable").ToString.Trim
@@ -143,7 +143,7 @@ Partial Public Class CLS_ContabilizaBAL
                 ' Stops at the first concept that fails, so the caller gets only one message at a
                 ' time.
                 For Each rowFactura In FacturaBookDocument.dtDet.Rows
-                    CveProducto = rowFactura("CFD_NoIdentificacion")
+                    CveProducto = If(IsDBNull(rowFactura("CFD_NoIdentificacion")), String.Empty, rowFactura("CFD_NoIdentificacion").ToString)
                     searchDs = New CLS_BookDataset("CF_Proc_CuentaConceptoProd", String.Format("Code = '{0}'", CveProducto.Replace("'", "''")))
                     CveCtaContable = String.Empty
 
@@ -218,6 +218,8 @@ Partial Public Class CLS_ContabilizaBAL
                     PolizaInfo.TipoMovimiento = "C"
                 Case "D" 'Debito
                     PolizaInfoExt.ReferenciaMovto = Funciones.StringLimit("ANULACION DEL CPTO X CXC FACT:" & rowFactura("CFD_Serie") & rowFactura("CFD_Folio") & rowFactura("Name"), 150, Nothing)
+                    PolizaInfo.NumReferencia = CStr(rowFactura("CFD_Folio"))
+                    PolizaInfo.TipoMovimiento = "D"
             End Select
 
             PolizaInfo.FechaPoliza = CDate(rowFactura("CFD_Fecha"))
@@ -257,7 +259,7 @@ Partial Public Class CLS_ContabilizaBAL
             'Se Buscó en el proc_BuscaXMLRFC
             Dim Importe As Double = CDbl(rowFactura("CFD_Total"))
             Dim Moneda As String = IIf(IsDBNull(rowFactura("CFD_Moneda")), String.Empty, rowFactura("CFD_Moneda"))
-            Dim Paridad As Double = IIf(IsDBNull(rowFactura("CFD_TipoCambio")), String.Empty, rowFactura("CFD_TipoCambio"))
+            Dim Paridad As Double = If(IsDBNull(rowFactura("CFD_TipoCambio")), 1, CDbl(rowFactura("CFD_TipoCambio")))
 
             If ConfigGralCxCInfo.FacturasAPolizasDolaresAsientoComplementaria = "ASIENTOS" Then
                 If Moneda = "MXN" Then
