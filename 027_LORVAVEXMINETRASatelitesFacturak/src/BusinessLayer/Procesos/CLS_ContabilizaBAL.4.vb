@@ -250,9 +250,8 @@ Partial Public Class CLS_ContabilizaBAL
                 ImporteIVA_Prov = CDbl(rowFactura("귻뒃욗뫠뚪뙹삼뗸愿쬱돃읷삲쌡떟"))
 
                 Dim Moneda As String = CStr(IIf(IsDBNull(rowFactura("귻뒃욗뫠뚪뙹鍋＼뗸愿쬱돃읷삲쌡떟")), String.Empty, rowFactura("귻뒃욗뫠뚪뙹鍋＼뗸愿쬱돃읷삲쌡떟")))
-                ' IIf evaluates both branches. A null rate reaches CDbl as an empty string, which
-                ' throws, and the catch below wraps that error.
-                Dim ParidadDolar As Double = CDbl(IIf(IsDBNull(rowFactura("귻뒃욗뫠뚪웶욵렮뗸愿쬱돃읷삲쌡떟")), String.Empty, rowFactura("귻뒃욗뫠뚪웶욵렮뗸愿쬱돃읷삲쌡떟")))
+                ' A null rate counts as 1.
+                Dim ParidadDolar As Double = CDbl(IIf(IsDBNull(rowFactura("귻뒃욗뫠뚪웶욵렮뗸愿쬱돃읷삲쌡떟")), 1, rowFactura("귻뒃욗뫠뚪웶욵렮뗸愿쬱돃읷삲쌡떟")))
 
                 ' With the configuration flag set, an amount in the matching currency is divided
                 ' by the rate. A zero rate gives Infinity or NaN rather than an exception.
@@ -364,9 +363,9 @@ Partial Public Class CLS_ContabilizaBAL
             Return PolizaInfo
 
         Catch ex As Exception
-            ' The inner message is appended to the text instead of being passed as a format
-            ' argument.
-            Throw New Exception(String.Format("쇫뛶뗓벱벴쎄漆냪쬱돃떘뙊뺙뛖뚒뉈꺟錙꾌쵺괺뢝쌡" & ex.Message))
+            ' The text and the inner message are both passed as format arguments, so neither is
+            ' read as a format.
+            Throw New Exception(String.Format("{0}{1}", "쇫뛶뗓벱벴쎄漆냪쬱돃떘뙊뺙뛖뚒뉈꺟錙꾌쵺괺뢝쌡", ex.Message))
         End Try
     End Function
 #End Region
