@@ -308,7 +308,7 @@ Partial Public Class CLS_ContabilizaBAL
                 ' conversion it becomes Credito or Cargo and MontoXML.
                 Tcambio = rowFactura.Item(Constantes.CT_AUX_TIPO_CAMBIO)
                 Dim Moneda As String = CType(IIf(IsDBNull(rowFactura.Item(Constantes.CT_AUX_CLASIFICACION)), String.Empty, rowFactura.Item(Constantes.CT_AUX_CLASIFICACION)), String)
-                Dim Paridad As Double = CType(IIf(IsDBNull(rowFactura.Item(Constantes.CT_AUX_PARIDAD)), String.Empty, rowFactura.Item(Constantes.CT_AUX_PARIDAD)), Double)
+                Dim Paridad As Double = CType(IIf(IsDBNull(rowFactura.Item(Constantes.CT_AUX_PARIDAD)), 1.0, rowFactura.Item(Constantes.CT_AUX_PARIDAD)), Double)
 
                 ' Complement amount conversion. With the peso setting, a US-currency value is
                 ' divided by the parity. Otherwise a non-US value is rounded to 2 decimals in
