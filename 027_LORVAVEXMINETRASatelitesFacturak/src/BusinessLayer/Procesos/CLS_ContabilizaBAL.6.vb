@@ -223,9 +223,9 @@ Partial Public Class CLS_ContabilizaBAL
 
         Try
 
-            ' Same query as ExisteNotaDeCreditoEnPolizas: it matches any Cliente row for the
-            ' folio.
-            Dim mSqlMov As String = String.Format("Select * from Polizas (nolock) Where NumPoliza = '{0}' and CveBusqueda2 = 'Cliente' ", If(FolioFactura, String.Empty).Replace("'", "''"))
+            ' Like ExisteNotaDeCreditoEnPolizas, but it matches any Tesoreria row for the
+            ' folio, where cancelled entries are written.
+            Dim mSqlMov As String = String.Format("Select * from Polizas (nolock) Where NumPoliza = '{0}' and CveBusqueda2 = 'Tesoreria' ", If(FolioFactura, String.Empty).Replace("'", "''"))
             Dim mTableMov As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset = New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("Polizas", mSqlMov)
 
             If mTableMov.HeaderTable IsNot Nothing Then
