@@ -38,9 +38,9 @@ Partial Public Class CLS_ContabilizaBAL
 
                 .DescripCuenta = _CuentaContable.Descripcion
                 ' The reference is cut to 150 characters.
-                .ReferenciaMovto = StringLimit(CtesBooks.DesdeCliente & Dt(CtesFacturas.Serie) & Dt(CtesFacturas.Folio) & vbTab & CtesFacturas.NumFactura, 150)
+                .ReferenciaMovto = StringLimit(CtesBooks.DesdeCliente & Dt(CtesFacturas.Serie) & Dt(CtesFacturas.Folio) & vbTab & Dt(CtesFacturas.NumFactura), 150)
                 If BusqAuxiliar = CtesBooks.BusqAuxiliarProv Then
-                    .ReferenciaMovto = StringLimit(CtesBooks.DesdeProveedores & Dt(CtesFacturas.Serie) & Dt(CtesFacturas.Folio) & vbTab & CtesFacturas.NumFactura, 150)
+                    .ReferenciaMovto = StringLimit(CtesBooks.DesdeProveedores & Dt(CtesFacturas.Serie) & Dt(CtesFacturas.Folio) & vbTab & Dt(CtesFacturas.NumFactura), 150)
                 End If
                 ' Provider lines are dated by capture date and customer lines by invoice date.
                 .FechaPoliza = Dt(CtesFacturas.FechaFactura)
@@ -175,8 +175,8 @@ Partial Public Class CLS_ContabilizaBAL
             ListaMovtosPoliza.Add(InsertaMovto(UUID.ToString.Trim, CveCtaCliente, NumFactura, CantidadAbonar, NumeroDeposito, String.Empty, String.Empty, 0, FechaPoliza, Folio, IdCaptura, False, String.Empty, String.Empty, 0))
             ' The comparison against SinIva ignores case.
             If String.Compare(CoreBAL.dtEnc.Rows(0)(CtesFacturas.IvaTrasladadoFacturList), SinIva, True) = 0 Then
-                InsertaMovto(CveCtaCliente, NumFactura, CantidadIvaTrasladado, CtaContable_CadenasNuevas, NumeroDeposito, FechaPoliza, Folio, IdCaptura, False, CtesBooks.SinDep)
-                InsertaMovto(CveCtaCliente, NumFactura, CantidadIvaTrasladado, CtaContable_IvaTrasladado, NumeroDeposito, FechaPoliza, Folio, IdCaptura, String.Empty, False)
+                ListaMovtosPoliza.Add(InsertaMovto(CveCtaCliente, NumFactura, CantidadIvaTrasladado, CtaContable_CadenasNuevas, NumeroDeposito, FechaPoliza, Folio, IdCaptura, False, CtesBooks.SinDep))
+                ListaMovtosPoliza.Add(InsertaMovto(CveCtaCliente, NumFactura, CantidadIvaTrasladado, CtaContable_IvaTrasladado, NumeroDeposito, FechaPoliza, Folio, IdCaptura, String.Empty, False))
             End If
             Dim polizabal As New CLS_PolizaBAL(CtesBooks.PolizasPolizaNombre)
             ' All collected movements are saved in a single call.
