@@ -40,11 +40,9 @@ Partial Public Class CLS_ContabilizaBAL
             CargaMesAñoProceso()
 
             If Microsoft.VisualBasic.Month(FechaPoliza) <> MesProceso OrElse Microsoft.VisualBasic.Year(FechaPoliza) <> AnioProceso Then
-                ' A date is rejected only when its year is not later than the process year and its
-                ' month is before the process month. With process month 5, a month 3 date of the
-                ' same or an earlier year is rejected. A month 8 date of an earlier year passes,
-                ' and any date in a later year passes.
-                If Microsoft.VisualBasic.Year(FechaPoliza) <= AnioProceso AndAlso Microsoft.VisualBasic.Month(FechaPoliza) < MesProceso Then
+                ' A date before the process period is rejected. With process period 5/2024,
+                ' 3/2024 and 8/2023 are rejected, while 8/2024 and any date of a later year pass.
+                If Microsoft.VisualBasic.Year(FechaPoliza) < AnioProceso OrElse (Microsoft.VisualBasic.Year(FechaPoliza) = AnioProceso AndAlso Microsoft.VisualBasic.Month(FechaPoliza) < MesProceso) Then
                     Throw New Exception("El año de la fecha del periodo no coincide con el mes en proceso:" & MesProceso & "/" & AnioProceso & ", debe actualizar su mes o año de proceso.")
                 End If
             End If
@@ -69,9 +67,9 @@ Partial Public Class CLS_ContabilizaBAL
             ' This check applies only when CteAplicaDiferencias is "SI", compared ignoring case,
             ' and the payment currency is not MXN.
             If String.Compare(ConfigCxC.dtEnc.Rows(0)("CteAplicaDiferencias").ToString.Trim, "SI", True) = 0 AndAlso String.Compare(Moneda, "MXN", True) <> 0 Then
-                If String.IsNullOrEmpty(ConfigCxC.dtEnc.Rows(0)("TipoCambioCliente")) Then
+                If String.IsNullOrEmpty(ConfigCxC.dtEnc.Rows(0)("TipoCambioCliente").ToString.Trim) Then
                     Throw New Exception("Se requiere una cuenta de tipo de cambio del Cliente para la diferencia de tipos de cambio.")
-                ElseIf String.IsNullOrEmpty(ConfigCxC.dtEnc.Rows(0)("CteOpcionDifer")) Then
+                ElseIf String.IsNullOrEmpty(ConfigCxC.dtEnc.Rows(0)("CteOpcionDifer").ToString.Trim) Then
                     Throw New Exception("Se requiere el tipo de operación 'Suma/Resta' para las diferencias de Cuentas por Cobrar.")
                 End If
             End If
@@ -212,7 +210,7 @@ Partial Public Class CLS_ContabilizaBAL
                 If ConfigCxC.dtEnc.Rows(0)("CteOpcionDifer") IsNot Nothing AndAlso ConfigCxC.dtEnc.Rows(0)("CteOpcionDifer") IsNot DBNull.Value Then
                     CveOpcionDiferTipCambioComprador = ConfigCxC.dtEnc.Rows(0)("CteOpcionDifer")
                 End If
-                If String.IsNullOrWhiteSpace(CveOpcionDiferTipCambioComprador) Then
+                If Not String.IsNullOrWhiteSpace(CveOpcionDiferTipCambioComprador) Then
                     If String.Compare(CveOpcionDiferTipCambioComprador.ToString.Trim, "SI", True) = 0 Then
 
                         Dim TotalFactura As Double = ObtenTotalFYImpuestosTraslado(FacturaVista)
@@ -240,7 +238,7 @@ Partial Public Class CLS_ContabilizaBAL
 
                 ' The Else branch runs when CteAplicaDiferencias is empty or null in the
                 ' configuration.
-                If String.IsNullOrWhiteSpace(DivisionPagoAlCliente) Then
+                If Not String.IsNullOrWhiteSpace(DivisionPagoAlCliente) Then
                     If String.Compare(DivisionPagoAlCliente, "SI", True) = 0 Then
                         If Not String.IsNullOrEmpty(CveMonedaTipoDeCambio) AndAlso String.Compare(Moneda, "MXN", True) <> 0 Then
                             Dim MontoPagoProvOLD As Double = MontoPagoTotal - ImporteAplicadoFAC - (ImporteAplicadoFAC * (TipoDeCambioPagado - TipoCambioPago))
@@ -274,7 +272,7 @@ Partial Public Class CLS_ContabilizaBAL
                 CtaBancoComisiones = ConfigCxC.dtEnc.Rows(0)("CteCtaGastosBco")
             End If
 
-            If String.IsNullOrWhiteSpace(CtaBancoComisiones) Then
+            If Not String.IsNullOrWhiteSpace(CtaBancoComisiones) Then
                 If String.Compare(CtaBancoComisiones, "SI", True) = 0 Then
 
                     Dim visita = ConfigCxC.dtEnc.Rows(0)
@@ -289,7 +287,7 @@ Partial Public Class CLS_ContabilizaBAL
                         Dim FacturasBAL2 As New CLS_ComprobanteBAL()
 
                         For Each FacturaSeleccionada As DataRow In eFacturasPagar_DataSet.HeaderTable.Rows
-                            If Not IsDBNull(FacturaSeleccionada("NumDoctoCtaCobrar") And Not IsDBNull(FacturaSeleccionada("NumPagoCaja"))) Then
+                            If Not IsDBNull(FacturaSeleccionada("NumDoctoCtaCobrar")) AndAlso Not IsDBNull(FacturaSeleccionada("NumPagoCaja")) Then
                                 Dim FacturaNum As String = FacturaSeleccionada("FacturaFolio")
                                 Dim ServieFac As String = FacturaSeleccionada("NumDoctoCaja")
 
@@ -344,7 +342,7 @@ Partial Public Class CLS_ContabilizaBAL
 
                         'ABONO A LA CUENTA DEL BANCO
 
-                        ListaPoliza.Add(AddPoliza(CStr(visita("ClienteCTA")), MontoPagoTotal, SerieFactura, FechaPoliza, FolioPoliza, IdCapturaContable, EsCancelacion, ServicioYDepartoc, String.Empty, secuencia))
+                        ListaPoliza.Add(AddPoliza(CStr(visita("ClienteCTA")), MontoPagoTotal, SerieFactura, FechaPoliza, IdCapturaContable, FolioPoliza, EsCancelacion, ServicioYDepartoc, String.Empty, secuencia))
 
                         secuencia = secuencia + 1
 
