@@ -372,7 +372,7 @@ Partial Public Class CLS_ContabilizaBAL
     End Function
 
     ''' <summary>
-    ''' Builds a concept line. The sign of Importe decides the side, except on cancellation.
+    ''' Builds a concept line. The sign of Importe decides the side, and cancellation reverses it.
     ''' </summary>
     Private Function InitPolizaMovimientoConcepto(ByVal Cuenta As String, ByVal Importe As Double, ByVal NumReferencia As String, ByVal SerieReferencia As String, ByVal FechaPoliza As Date,
                                                   ByVal FolioPoliza As Long, ByVal IdCapturaContable As Integer, ByVal CancelaFactura As Boolean,
@@ -418,11 +418,15 @@ Partial Public Class CLS_ContabilizaBAL
                 If Not String.IsNullOrWhiteSpace(ConceptoServicio) Then
                     .CopaConceptoServicio = ConceptoServicio
                 End If
-                ' On cancellation Importe goes to Credito unchanged, with no sign correction. For
-                ' example, -80 is stored as Credito -80.
+                ' On cancellation the sides swap. For example, -80 is stored as Cargo 80.
                 If CancelaFactura Then
-                    .Cargo = 0
-                    .Credito = Importe
+                    If Importe < 0 Then
+                        .Cargo = Importe * -1
+                        .Credito = 0
+                    Else
+                        .Cargo = 0
+                        .Credito = Importe
+                    End If
                 ElseIf Importe < 0 Then
                     .Cargo = 0
                     .Credito = Importe * -1
