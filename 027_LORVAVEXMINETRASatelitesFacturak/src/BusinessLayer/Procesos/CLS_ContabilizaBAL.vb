@@ -261,7 +261,7 @@ Namespace BusinessLayer.Procesos
 
                     End If
                 Else
-                    Dim ContabilizaBAL As Aldevia.CLS_ContabilizaBAL = New Aldevia.CLS_ContabilizaBAL()
+                    Dim ContabilizaBAL As Aldevia.CLS_ContabilizaBAL = New Aldevia.CLS_ContabilizaBAL With {.ConnectionString = Me.ConnectionString}
                     If DeptoPadre.ToString().Trim() = String.Empty Then
                         DeptoPadre = ContabilizaBAL.ObtenDeptoVacio(serie)
                     End If
@@ -349,10 +349,10 @@ Namespace BusinessLayer.Procesos
 
                                 ' The order account lines use the header-level service with no
                                 ' department.
-                                PolizaList.Add(InsertaCargo("Facturacion", StatusFactura, FacturaRow, .CtaClienteOrden, String.Empty, ServicioCxC, String.Empty, Date.MinValue))
+                                PolizaList.Add(InsertaCargo("Facturacion", StatusFactura, FacturaRow, .CtaClienteOrden, IdBookDocument, String.Empty, ServicioCxC, Date.MinValue))
 
                                 If Not IsDBNull(.CtaDevengarOrden) Then
-                                    PolizaList.Add(Me.InsertaCargo("Facturacion", StatusFactura, FacturaRow, .CtaDevengarOrden, String.Empty, ServicioCxC))
+                                    PolizaList.Add(Me.InsertaCargo("Facturacion", StatusFactura, FacturaRow, .CtaDevengarOrden, IdBookDocument, String.Empty, ServicioCxC, Date.MinValue))
                                 Else
                                     Throw New Exception("Cta. Devengar no esta configurada")
                                 End If
@@ -370,11 +370,11 @@ Namespace BusinessLayer.Procesos
                     Next
                 End If
 
-                ' Totals are compared exactly as Double values. For example, 1160.00 in charges
+                ' Totals are compared after rounding their difference to cents. For example, 1160.00 in charges
                 ' against 1159.99 in credits adds a line to CveCtaAjuste, which was validated
                 ' earlier. The adjustment receives the full list so it can see every line already
                 ' built.
-                If TotalCargo <> TotalCredito Then
+                If Math.Round(TotalCargo - TotalCredito, 2) <> 0 Then
                     If StatusFactura = "Facturacion" Then
                         PolizaList.Add(Inserta_Ajuste(StatusFactura, FacturaRow, ConfigGralCxCInfo.CveCtaAjuste, FacturaRow("FechaDocumentoISO8601").ToString().Trim(), PolizaList))
                     End If
