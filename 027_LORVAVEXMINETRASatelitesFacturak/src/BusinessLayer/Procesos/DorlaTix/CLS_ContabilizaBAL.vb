@@ -222,9 +222,9 @@ Public Class CLS_ContabilizaBAL
                 CtaCxP = rowCliente(0)("cveCtaContableDolarCxP").ToString.Trim()
             End If
 
-            ' For "MAD", both dollar accounts must be filled in, and each must exist at level 8,
-            ' before any line is built.
-            If TipoFactura = "MAD" Then
+            ' For any currency other than "01", both dollar accounts must be filled in, and each
+            ' must exist at level 8, before any line is built.
+            If TipoFactura <> "01" Then
                 If CtaCxC = String.Empty Then
                     Return "ERROR, El cliente no cuenta con una cuenta contable asignada en moneda extranjera (venta en dolares)"
                 ElseIf CtaCxP = String.Empty Then
