@@ -159,7 +159,7 @@ Namespace BusinessLayer.Soldenia
                                                               _factura, _
                                                               True, _
                                                               True, _
-                                                              gSystemConfig.AutomaticSendToPrinterFactura, _
+                                                              gSystemConfig.PrinterNameFacturas, _
                                                               String.Empty, _
                                                               String.Empty, _
                                                               String.Empty)
@@ -333,7 +333,9 @@ Namespace BusinessLayer.Soldenia
                         FillAdendas(FileInfo)
 
                         'Para las notas de crédito, el Folio es el mismo de la nota de devolución que trajo el archivo
-                        FileInfo.FolioNumber = FileInfo.Observaciones1
+                        If FileInfo.TypeOperacion = TypeCFD.Egreso Then
+                            FileInfo.FolioNumber = FileInfo.Observaciones1
+                        End If
                         Return 1
                     End If
                 End If
@@ -610,7 +612,7 @@ Namespace BusinessLayer.Soldenia
         ''' picks the layout. Detalle is cleared first so rereading a file does not duplicate items.
         ''' </summary>
         Sub GetInfoDetailsFromFile(ByVal FileInfo As CLS_FileInfo) Implements IFacturakFilesInterfase.GetInfoDetailsFromFile
-            Dim str As StreamReader
+            Dim str As StreamReader = Nothing
             Dim cad As String
             Dim _FileInfoDetail As CLS_OperacionDetalleInfo
             Dim IsBonificacion As Boolean = False
@@ -627,9 +629,10 @@ Namespace BusinessLayer.Soldenia
 
                     If FileInfo.TypeOperacion = TypeCFD.Ingreso Then
                         ClaveGrupo = Mid(cad, 1, 7)
+                        Dim Etiqueta As String = Mid(cad, 1, 20).Trim()
 
-                        If ClaveGrupo.Trim() = "BONIFICACION" OrElse ClaveGrupo.Trim() = "CORTESIA" OrElse ClaveGrupo.Trim() = "DESCUENTO ESPECIAL" Then
-                            Select Case ClaveGrupo.Trim()
+                        If Etiqueta = "BONIFICACION" OrElse Etiqueta = "CORTESIA" OrElse Etiqueta = "DESCUENTO ESPECIAL" Then
+                            Select Case Etiqueta
                                 Case "BONIFICACION"
                                     IsBonificacion = True
                                 Case "CORTESIA"
@@ -648,7 +651,7 @@ Namespace BusinessLayer.Soldenia
                         ClaveGrupo = Mid(cad, 1, 20)
                         ' A line holding just BONIFICACION is not an item. It sets the flag for
                         ' every later line, whose items then carry ClaveGrupo BONIFICACION.
-                        If ClaveGrupo <> "BONIFICACION" AndAlso Mid(ClaveGrupo, 1, 7) <> "CORTESIA" Then
+                        If ClaveGrupo <> "BONIFICACION" AndAlso Mid(ClaveGrupo, 1, 8) <> "CORTESIA" Then
                             _FileInfoDetail = New CLS_OperacionDetalleInfo()
                             _FileInfoDetail.Cantidad = Val(Mid(cad, 45, 5))
 
@@ -683,6 +686,10 @@ Namespace BusinessLayer.Soldenia
                 str.Close()
             Catch ex As Exception
                 Throw ex
+            Finally
+                If Not str Is Nothing Then
+                    str.Close()
+                End If
             End Try
         End Sub
 
@@ -828,7 +835,7 @@ Namespace BusinessLayer.Soldenia
                     Case "AUO920915FF1"
                         If bal.GetAddenda(New CLS_AddendaInfo() With {.Rfc = "AUO920915FF1", .TipoComprobante = 1}) IsNot Nothing Then
                             If fileinfo.TypeOperacion = TypeCFD.Ingreso Then
-                                If dats.Length >= 8 Then
+                                If dats.Length >= 13 Then
                                     fileinfo.NumeroRemision = dats(11).Trim()
                                 End If
 
@@ -846,15 +853,15 @@ Namespace BusinessLayer.Soldenia
                                     fileinfo.ExtraNumerico1 = Convert.ToInt32(dats(11))
                                 End If
 
-                                If dats.Length >= 13 Then
+                                If dats.Length >= 14 Then
                                     fileinfo.Observaciones7 = dats(12).Trim()
                                 End If
 
-                                If dats.Length >= 14 Then
+                                If dats.Length >= 15 Then
                                     fileinfo.Observaciones9 = dats(13).Trim()
                                 End If
 
-                                If dats.Length >= 15 Then
+                                If dats.Length >= 16 Then
                                     fileinfo.Observaciones8 = dats(14).Trim()
                                 End If
 
@@ -868,7 +875,7 @@ Namespace BusinessLayer.Soldenia
 
                     Case "SPR971209GW5"
                         If bal.GetAddenda(New CLS_AddendaInfo() With {.Rfc = "SPR971209GW5", .TipoComprobante = 1}) IsNot Nothing Then
-                            If dats.Length >= 11 Then
+                            If dats.Length >= 13 Then
                                 fileinfo.NumeroRemision = dats(11).Trim()
                             End If
                         End If
