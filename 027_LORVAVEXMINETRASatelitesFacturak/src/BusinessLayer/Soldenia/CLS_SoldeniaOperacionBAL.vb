@@ -211,7 +211,7 @@ Namespace BusinessLayer.Soldenia
                         Dim Path As String = String.Format("{0}0", TempPath)
                         Dim CfdEntityResult As CFDLib.Entities.CfdEntity = cfd.GeneraFacturaEx(cLib_Certificado, cLib_Folio, cfdComprobante, Cadena, Path)
                         'Asignamos la hora correcta al comprobante
-                        CfdEntityResult.Fecha = cfdComprobante.Fecha
+                        If Not CfdEntityResult Is Nothing Then CfdEntityResult.Fecha = cfdComprobante.Fecha
                         If Not CfdEntityResult Is Nothing Then
                             Dim ComprobanteInfo As New CLS_ComprobanteInfo
                             ComprobanteInfo.CertificateSerialNumber = CfdEntityResult.NoCertificado
