@@ -416,11 +416,11 @@ Namespace BusinessLayer.Zalrevik
                         Dim newvalue As String = value.Replace(",", String.Empty)
                         value = newvalue
                     End If
-                    If IsNumeric(Val(value)) Then
+                    If String.IsNullOrWhiteSpace(value) OrElse IsNumeric(value) Then
                         ' Val always reads a period as the decimal point, whatever the current
-                        ' culture. It parses leading digits and stops at the first character it
-                        ' cannot use, so "12abc" gives 12 and "abc" or "" gives 0. A Nothing
-                        ' element passes Val but fails at ToString, and that error is rewrapped.
+                        ' culture. Text that is not numeric is rejected above, and "" gives 0. A
+                        ' Nothing element passes the check but fails at ToString, and that error
+                        ' is rewrapped.
                         ' The value passes through Double before it becomes Decimal, so digits
                         ' beyond Double precision are lost.
                         Return Val(value.ToString().Trim())
