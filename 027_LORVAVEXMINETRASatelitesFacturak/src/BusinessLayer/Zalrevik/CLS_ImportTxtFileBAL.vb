@@ -80,8 +80,8 @@ Public Class CLS_ImportTxtFileBAL
                                         gMaestra.Subtotal = Convert.ToDouble(GetDecimalValue(linedata, 17))
                                         gMaestra.Iva = Convert.ToDouble(GetDecimalValue(linedata, 18))
                                         gMaestra.Total = Convert.ToDouble(GetDecimalValue(linedata, 19))
-                                        ' Nonzero gives True and zero gives False. A blank or
-                                        ' non-numeric field reads as 0, so it gives False.
+                                        ' Nonzero gives True and zero gives False. A blank
+                                        ' field reads as 0, so it gives False.
                                         gMaestra.Cancelado = Convert.ToBoolean(GetDecimalValue(linedata, 20))
                                         gMaestra.ClaveNomina = GetStringValue(linedata, 21)
                                         gMaestra.TipoNomina = GetStringValue(linedata, 22)
@@ -123,6 +123,8 @@ Public Class CLS_ImportTxtFileBAL
 
             Catch exm As Exception
                 Throw New Exception(exm.Message)
+            Finally
+                If SReader IsNot Nothing Then SReader.Close()
             End Try
         End If
         Return data
@@ -158,10 +160,10 @@ Public Class CLS_ImportTxtFileBAL
                     If Not String.IsNullOrEmpty(data) Then
                         data = data.Replace("$", String.Empty)
                     End If
-                    If IsNumeric(Val(data)) Then
-                        ' Val reads only the leading number, always with "." as the decimal
-                        ' separator, and yields 0 for empty or non-numeric text. "12.5kg" gives
-                        ' 12.5 and "1,200" gives 1.
+                    Dim parsed As Decimal
+                    If String.IsNullOrWhiteSpace(data) OrElse Decimal.TryParse(data.Trim(), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, parsed) Then
+                        ' Val reads the number always with "." as the decimal separator, and
+                        ' yields 0 for empty text.
                         Dim result As Decimal = Val(data.ToString.Trim())
                         Return result
                     Else
@@ -250,7 +252,7 @@ Public Class CLS_ImportTxtFileBAL
                                         gMaestra.Observaciones9 = StringRequiredValidation(GetStringValue(linedata, 33), 50, False)
                                         gMaestra.Observaciones10 = StringRequiredValidation(GetStringValue(linedata, 34), 50, False)
                                         ' Extra numeric fields come through GetStringValue. Unlike
-                                        ' columns 16 to 19, a "$" sign or trailing text here fails
+                                        ' columns 16 to 19, a "$" sign here fails
                                         ' the numeric check instead of being stripped.
                                         gMaestra.ExtraNumerico1 = IntValidation(GetStringValue(linedata, 35), False)
                                         gMaestra.ExtraNumerico2 = IntValidation(GetStringValue(linedata, 36), False)
@@ -291,6 +293,8 @@ Public Class CLS_ImportTxtFileBAL
 
             Catch exm As Exception
                 Throw New Exception(exm.Message)
+            Finally
+                If SReader IsNot Nothing Then SReader.Close()
             End Try
         End If
         Return data
