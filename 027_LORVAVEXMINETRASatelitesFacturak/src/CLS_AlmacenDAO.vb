@@ -85,6 +85,7 @@ Public Class CLS_AlmacenDAO : Inherits CLS_BaseDataObject
                             .Servidor = CType(IIf(Not IsDBNull(oDataRow.Item("Servidor")), oDataRow.Item("Servidor"), String.Empty), String)
                             .UsuarioConexion = CType(IIf(Not IsDBNull(oDataRow.Item("UsrConexion")), oDataRow.Item("UsrConexion"), String.Empty), String)
                             .Pass = CType(IIf(Not IsDBNull(oDataRow.Item("Pass")), oDataRow.Item("Pass"), String.Empty), String)
+                            .BaseDatos = CType(IIf(Not IsDBNull(oDataRow.Item("BaseDatos")), oDataRow.Item("BaseDatos"), String.Empty), String)
                             .Departamento = CType(IIf(Not IsDBNull(oDataRow.Item("Departamento")), oDataRow.Item("Departamento"), String.Empty), String)
                             .Documento = CType(IIf(Not IsDBNull(oDataRow.Item("Documento")), oDataRow.Item("Documento"), String.Empty), String)
                             .IDAlmacen = CType(IIf(Not IsDBNull(oDataRow.Item("IDAlmacen")), oDataRow.Item("IDAlmacen"), String.Empty), String)
