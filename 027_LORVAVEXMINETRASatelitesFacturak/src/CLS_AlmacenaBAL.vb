@@ -386,7 +386,7 @@ Public Class CLS_AlmacenaBAL
             Dim template As New eBook.BusinessLayer.CLS_Template()
             template.Description = oBookInfo.Name
             template.Fields = oFieldCollection
-            template.Version = "3.6.6.6"
+            template.Version = TemplateVersion
             Return New eBook.BusinessLayer.CLS_BookStructure(_AssemblyName, oBookInfo, Description, template)
 
         Catch ex As Exception
