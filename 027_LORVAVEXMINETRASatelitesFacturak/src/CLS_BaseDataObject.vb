@@ -15,44 +15,7 @@ Public Class CLS_BaseDataObject
 
         Dim con As SqlClient.SqlConnection
         Dim cmd As SqlClient.SqlCommand
-
-        If Not SqlHelper.CHKConnections Is Nothing Then
-            Dim cons = SqlHelper.GetCHKConnections(Me.ConnectionString)
-            If Not cons Is Nothing Then
-                con = cons.Item1
-                cmd = New SqlClient.SqlCommand(CommandText, cons.Item1, cons.Item2)
-            End If
-        Else
-            con = New SqlClient.SqlConnection(Me.ConnectionString)
-            con.Open()
-            cmd = New SqlClient.SqlCommand(CommandText, con)
-        End If
-
-        cmd.CommandTimeout = 120
-        If Not ParamNames Is Nothing Then
-            CreateParameters(cmd, ParamNames, ParamValues)
-        End If
-
-        ExecuteNonQuery = cmd.ExecuteNonQuery()
-
-        If (SqlHelper.CHKConnections Is Nothing) Then
-            con.Close()
-            If (Not con Is Nothing) Then
-                con.Dispose()
-            End If
-        End If
-
-        If (Not cmd Is Nothing) Then
-            cmd.Dispose()
-        End If
-
-    End Function
-
-    Function ExecuteScalar(ByVal CommandText As String, Optional ByVal ParamNames As String() = Nothing, Optional ByVal ParamValues As Object() = Nothing) As Object
-        ExecuteScalar = Nothing
-
-        Dim con As SqlClient.SqlConnection
-        Dim cmd As SqlClient.SqlCommand
+        Dim ownsCon As Boolean = False
 
         If Not SqlHelper.CHKConnections Is Nothing Then
             Dim cons = SqlHelper.GetCHKConnections(Me.ConnectionString)
@@ -61,32 +24,83 @@ Public Class CLS_BaseDataObject
                 cmd = New SqlClient.SqlCommand(CommandText, cons.Item1, cons.Item2)
             Else
                 con = New SqlClient.SqlConnection(Me.ConnectionString)
+                ownsCon = True
                 con.Open()
                 cmd = New SqlClient.SqlCommand(CommandText, con)
             End If
         Else
             con = New SqlClient.SqlConnection(Me.ConnectionString)
+            ownsCon = True
             con.Open()
             cmd = New SqlClient.SqlCommand(CommandText, con)
         End If
 
-        cmd.CommandTimeout = 120
-        If Not ParamNames Is Nothing Then
-            CreateParameters(cmd, ParamNames, ParamValues)
-        End If
-
-        ExecuteScalar = cmd.ExecuteScalar()
-
-        If (SqlHelper.CHKConnections Is Nothing) Then
-            con.Close()
-            If (Not con Is Nothing) Then
-                con.Dispose()
+        Try
+            cmd.CommandTimeout = 120
+            If Not ParamNames Is Nothing Then
+                CreateParameters(cmd, ParamNames, ParamValues)
             End If
+
+            ExecuteNonQuery = cmd.ExecuteNonQuery()
+        Finally
+            If ownsCon Then
+                con.Close()
+                If (Not con Is Nothing) Then
+                    con.Dispose()
+                End If
+            End If
+
+            If (Not cmd Is Nothing) Then
+                cmd.Dispose()
+            End If
+        End Try
+
+    End Function
+
+    Function ExecuteScalar(ByVal CommandText As String, Optional ByVal ParamNames As String() = Nothing, Optional ByVal ParamValues As Object() = Nothing) As Object
+        ExecuteScalar = Nothing
+
+        Dim con As SqlClient.SqlConnection
+        Dim cmd As SqlClient.SqlCommand
+        Dim ownsCon As Boolean = False
+
+        If Not SqlHelper.CHKConnections Is Nothing Then
+            Dim cons = SqlHelper.GetCHKConnections(Me.ConnectionString)
+            If Not cons Is Nothing Then
+                con = cons.Item1
+                cmd = New SqlClient.SqlCommand(CommandText, cons.Item1, cons.Item2)
+            Else
+                con = New SqlClient.SqlConnection(Me.ConnectionString)
+                ownsCon = True
+                con.Open()
+                cmd = New SqlClient.SqlCommand(CommandText, con)
+            End If
+        Else
+            con = New SqlClient.SqlConnection(Me.ConnectionString)
+            ownsCon = True
+            con.Open()
+            cmd = New SqlClient.SqlCommand(CommandText, con)
         End If
 
-        If (Not cmd Is Nothing) Then
-            cmd.Dispose()
-        End If
+        Try
+            cmd.CommandTimeout = 120
+            If Not ParamNames Is Nothing Then
+                CreateParameters(cmd, ParamNames, ParamValues)
+            End If
+
+            ExecuteScalar = cmd.ExecuteScalar()
+        Finally
+            If ownsCon Then
+                con.Close()
+                If (Not con Is Nothing) Then
+                    con.Dispose()
+                End If
+            End If
+
+            If (Not cmd Is Nothing) Then
+                cmd.Dispose()
+            End If
+        End Try
 
     End Function
 
@@ -95,41 +109,51 @@ Public Class CLS_BaseDataObject
 
         Dim con As SqlClient.SqlConnection
         Dim cmd As SqlClient.SqlCommand
+        Dim ownsCon As Boolean = False
+        Dim da As SqlClient.SqlDataAdapter = Nothing
 
         If Not SqlHelper.CHKConnections Is Nothing Then
             Dim cons = SqlHelper.GetCHKConnections(Me.ConnectionString)
             If Not cons Is Nothing Then
                 con = cons.Item1
                 cmd = New SqlClient.SqlCommand(CommandText, cons.Item1, cons.Item2)
+            Else
+                con = New SqlClient.SqlConnection(Me.ConnectionString)
+                ownsCon = True
+                con.Open()
+                cmd = New SqlClient.SqlCommand(CommandText, con)
             End If
         Else
             con = New SqlClient.SqlConnection(Me.ConnectionString)
+            ownsCon = True
             con.Open()
             cmd = New SqlClient.SqlCommand(CommandText, con)
         End If
 
-        cmd.CommandTimeout = 480
-        If Not ParamNames Is Nothing Then
-            CreateParameters(cmd, ParamNames, ParamValues)
-        End If
-
-        Dim da = New SqlClient.SqlDataAdapter(cmd)
-        da.Fill(Result)
-
-        If (SqlHelper.CHKConnections Is Nothing) Then
-            con.Close()
-            If (Not con Is Nothing) Then
-                con.Dispose()
+        Try
+            cmd.CommandTimeout = 480
+            If Not ParamNames Is Nothing Then
+                CreateParameters(cmd, ParamNames, ParamValues)
             End If
-        End If
 
-        If (Not cmd Is Nothing) Then
-            cmd.Dispose()
-        End If
+            da = New SqlClient.SqlDataAdapter(cmd)
+            da.Fill(Result)
+        Finally
+            If ownsCon Then
+                con.Close()
+                If (Not con Is Nothing) Then
+                    con.Dispose()
+                End If
+            End If
 
-        If (Not da Is Nothing) Then
-            da.Dispose()
-        End If
+            If (Not cmd Is Nothing) Then
+                cmd.Dispose()
+            End If
+
+            If (Not da Is Nothing) Then
+                da.Dispose()
+            End If
+        End Try
 
         Return Result
     End Function
