@@ -18,7 +18,7 @@ Public Class CLS_CapturaCambioV33DAO
             sqlCmd = String.Format("{0}{1}", sqlCmd, CapturaInfo.IdLicencia)
             sqlCmd = String.Format("{0}{1}", sqlCmd, CapturaInfo.Licencia)
             sqlCmd = String.Format("{0}{1}", sqlCmd, CapturaInfo.IdProyecto)
-            sqlCmd = String.Format("{0}'{1}'", sqlCmd, CapturaInfo.Mensaje)
+            sqlCmd = String.Format("{0}'{1}'", sqlCmd, Replace(CapturaInfo.Mensaje, "'", "''"))
 
             Dim service As New LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.Service
             service.AuthSoapHdValue = New LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.AuthSoapHd With {.UserName = m_User, .Password = m_Pass}
