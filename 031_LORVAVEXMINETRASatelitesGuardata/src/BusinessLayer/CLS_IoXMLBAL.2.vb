@@ -17,6 +17,7 @@ Namespace BusinessLayer
             Dim Fecha As Date
 
             Dim ComprobanteInfoFile As New CLS_ComprobanteInfo
+            Try
             ' Repairs ü and Ü whose UTF-8 bytes were read as single-byte characters, before the
             ' text is parsed.
             ComprobanteInfoFile.CFDXML = Me.ReadTextFile(FilePath, Nothing).Replace("Ã¼", "ü").Replace("Ãœ", "Ü")
@@ -30,8 +31,8 @@ Namespace BusinessLayer
 
             Dim reader As StringReader = New StringReader(ComprobanteInfoFile.CFDXML)
             Dim DataSetComprobante As New DataSet
-            ' A load error is ignored here. It surfaces as a missing Comprobante table inside the
-            ' Try below.
+            ' A load error is ignored here. It surfaces as a missing Comprobante table further
+            ' on.
             Try
                 DataSetComprobante.ReadXml(reader)
             Catch ex As Exception
@@ -40,7 +41,6 @@ Namespace BusinessLayer
 
 
 
-            Try
                 'Valida si son comprobantes de los que emite y recibe la empresa
                 If IsValid(FilePath) = False Then Return Nothing
 
@@ -390,14 +390,14 @@ Namespace BusinessLayer
                 BitacoraInfo.FullFileName = IIf(Not IsDBNull(Info("FullFileName")), Info("FullFileName"), "Archivo Invalido")
                 BitacoraInfo.Origen = IIf(Not IsDBNull(Info("Origen")), Info("Origen"), "Desconocido")
                 BitacoraInfo.FechaDeEvento = Now.Date
-                ' Web imports save the entry here because the Throw just below leaves Finally
-                ' before the save at the end. The caller then gets the exception, not the row.
-                ' Desktop imports get the row back with IsValid = 2.
+                ' A failed web import saves the entry here because the Throw just below leaves
+                ' Finally before the save at the end. The caller then gets the exception, not the
+                ' row. Desktop imports get the row back with IsValid = 2.
                 If Me.IsWebImporting = True Then
                     BitacoraInfo.Usuario = "Desconocido"
                     BitacoraInfo.Evento = "Importación Web"
-                    BitacoraBAl.Save(BitacoraInfo)
-                    If Info("IsValid") = 2 AndAlso Not IsDBNull(Info("ResultMessage")) AndAlso Not String.IsNullOrEmpty(Info("ResultMessage")) Then
+                    If Not IsDBNull(Info("IsValid")) AndAlso Info("IsValid") = 2 AndAlso Not IsDBNull(Info("ResultMessage")) AndAlso Not String.IsNullOrEmpty(Info("ResultMessage")) Then
+                        BitacoraBAl.Save(BitacoraInfo)
                         Throw New Exception(Info("ResultMessage"))
                     End If
                 Else
