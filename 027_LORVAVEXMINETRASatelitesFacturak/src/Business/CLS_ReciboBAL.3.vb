@@ -412,9 +412,9 @@ Namespace Business
             drow(FieldName.CURP) = aEntity.Curp
             drow(FieldName.TipoRegimen) = aEntity.TipoRegimen
             drow(FieldName.NumSeguridadSocial) = aEntity.NumSeguridadSocial
-            drow(FieldName.FechaPago) = IIf(aEntity.FechaPago.Year < 1753, 1754, aEntity.FechaPago)
-            drow(FieldName.FechaInicialPago) = IIf(aEntity.FechaInicialPago.Year < 1753, 1754, aEntity.FechaInicialPago)
-            drow(FieldName.FechaFinalPago) = IIf(aEntity.FechaFinalPago.Year < 1753, 1754, aEntity.FechaFinalPago)
+            drow(FieldName.FechaPago) = IIf(aEntity.FechaPago.Year < 1753, New DateTime(1754, 1, 1), aEntity.FechaPago)
+            drow(FieldName.FechaInicialPago) = IIf(aEntity.FechaInicialPago.Year < 1753, New DateTime(1754, 1, 1), aEntity.FechaInicialPago)
+            drow(FieldName.FechaFinalPago) = IIf(aEntity.FechaFinalPago.Year < 1753, New DateTime(1754, 1, 1), aEntity.FechaFinalPago)
             drow(FieldName.NumDiasPagados) = aEntity.NumDiasPagados
             drow(FieldName.Departamento) = aEntity.Departamento
             drow(FieldName.CLABE) = aEntity.Clabe
