@@ -38,9 +38,9 @@ Namespace Business
             aRow(FieldName.CURP) = aEntity.Curp
             aRow(FieldName.TipoRegimen) = aEntity.TipoRegimen
             aRow(FieldName.NumSeguridadSocial) = aEntity.NumSeguridadSocial
-            aRow(FieldName.FechaPago) = IIf(aEntity.FechaPago.Year < 1753, 1754, aEntity.FechaPago)
-            aRow(FieldName.FechaInicialPago) = IIf(aEntity.FechaInicialPago.Year < 1753, 1754, aEntity.FechaInicialPago)
-            aRow(FieldName.FechaFinalPago) = IIf(aEntity.FechaFinalPago.Year < 1753, 1754, aEntity.FechaFinalPago)
+            aRow(FieldName.FechaPago) = IIf(aEntity.FechaPago.Year < 1753, New DateTime(1754, 1, 1), aEntity.FechaPago)
+            aRow(FieldName.FechaInicialPago) = IIf(aEntity.FechaInicialPago.Year < 1753, New DateTime(1754, 1, 1), aEntity.FechaInicialPago)
+            aRow(FieldName.FechaFinalPago) = IIf(aEntity.FechaFinalPago.Year < 1753, New DateTime(1754, 1, 1), aEntity.FechaFinalPago)
             aRow(FieldName.NumDiasPagados) = aEntity.NumDiasPagados
             aRow(FieldName.Departamento) = aEntity.Departamento
             aRow(FieldName.CLABE) = aEntity.Clabe
