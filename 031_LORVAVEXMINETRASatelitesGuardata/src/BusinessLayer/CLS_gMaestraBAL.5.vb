@@ -519,8 +519,8 @@ Namespace BusinessLayer
 
         ''' <summary>
         ''' Creates the client/supplier cube only when a lookup by name finds none. An existing
-        ''' cube, its report source and its layout are left untouched. Any exception is swallowed
-        ''' and the result is always Nothing, so callers cannot tell whether a cube was created.
+        ''' cube, its report source and its layout are left untouched. Any exception is passed on
+        ''' to the caller; otherwise the result is Nothing.
         ''' </summary>
         Public Function GetCreateClientSupplierCube(ByVal Satellite As Integer, ByVal FieldMaestra As CLS_gMaestraInfo.FieldNames) As Object
 
@@ -569,7 +569,7 @@ Namespace BusinessLayer
                 End If
 
             Catch ex As Exception
-
+                Throw
             End Try
 
             Return Nothing
