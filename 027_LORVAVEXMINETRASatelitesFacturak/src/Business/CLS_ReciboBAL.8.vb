@@ -111,6 +111,7 @@ Partial Public Class CLS_ReciboBAL
                                 ds.HeaderTable.Rows.Add(row)
                             Next
                         End If
+                    Next
 
                         If Not NominaEntity.Percepciones.JubilacionPensionRetiro Is Nothing Then
                             Dim row2 = ds.HeaderTable.NewRow
@@ -142,7 +143,6 @@ Partial Public Class CLS_ReciboBAL
 
                             ds.HeaderTable.Rows.Add(row3)
                         End If
-                    Next
 
                 End If
             End If
