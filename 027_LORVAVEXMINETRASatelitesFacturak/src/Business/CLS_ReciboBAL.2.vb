@@ -147,10 +147,12 @@ Namespace Business
                                     .HeaderTable.Rows.Add(oNuevoRenglon2)
                                 Next
                             End If
+                        End With
+                    Next
 
-                            ' This block sits inside the perception loop, so the receipt-level
-                            ' JubilacionPensionRetiro row is added once per perception. For
-                            ' example, 3 perceptions give 3 identical JPR rows.
+                        With ds
+                            ' The receipt-level JubilacionPensionRetiro row is added once, after
+                            ' the perceptions.
                             If oNomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
                                 oNuevoRenglon = .HeaderTable.NewRow
                                 oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
@@ -169,7 +171,7 @@ Namespace Business
 
 
                             ' Like JPR, the SeparacionIndemnizacion row is added once per
-                            ' perception, not once per receipt.
+                            ' receipt.
                             If oNomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
                                 oNuevoRenglon = .HeaderTable.NewRow
                                 oNuevoRenglon = Write_RowS(Comprobante, oNomina, .HeaderTable.NewRow(), UUID)
@@ -188,7 +190,6 @@ Namespace Business
 
 
                         End With
-                    Next
                 End If
 
                 'Se llenan los conceptos de Otros Pagos de esta Deducción
