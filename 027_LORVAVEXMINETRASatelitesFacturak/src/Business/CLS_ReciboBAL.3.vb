@@ -126,6 +126,7 @@ Namespace Business
                                     ds.HeaderTable.Rows.Add(drow)
                                 Next
                             End If
+                        Next
 
                             'Jubilacion
                             If Not objnomina.Percepciones.JubilacionPensionRetiro Is Nothing Then
@@ -158,8 +159,6 @@ Namespace Business
                                 drow(FieldName.SeparacionIngresoNoAcumulable) = IIf(objnomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, objnomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
                                 ds.HeaderTable.Rows.Add(drow)
                             End If
-
-                        Next
 
                     End If
 
