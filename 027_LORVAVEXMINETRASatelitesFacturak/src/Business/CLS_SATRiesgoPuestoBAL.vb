@@ -88,7 +88,7 @@ Namespace Business
                     .Coord_Y = 25
                     .Description = "Descripcion"
                     .FieldName = "Descripcion"
-                    .FieldType = FieldTypeConst.FieldTypeNumeric
+                    .FieldType = FieldTypeConst.FieldTypeText
                     .Hide = False
                     .Length = 600
                     .Letter = String.Empty
