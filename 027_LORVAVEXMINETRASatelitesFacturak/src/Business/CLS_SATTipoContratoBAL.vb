@@ -89,7 +89,7 @@ Namespace Business
                     .Coord_Y = 25
                     .Description = "Descripcion"
                     .FieldName = "Descripcion"
-                    .FieldType = FieldTypeConst.FieldTypeNumeric
+                    .FieldType = FieldTypeConst.FieldTypeText
                     .Hide = False
                     .Length = 100
                     .Letter = String.Empty
