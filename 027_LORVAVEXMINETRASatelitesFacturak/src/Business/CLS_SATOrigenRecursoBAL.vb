@@ -112,6 +112,7 @@ Namespace Business
             If xdtsParam IsNot Nothing AndAlso xdtsParam.Tables.Count > 0 AndAlso xdtsParam.Tables(0) IsNot Nothing AndAlso xdtsParam.Tables(0).Rows.Count > 0 Then
                 Dim dtTableParam As DataTable = xdtsParam.Tables(0)
                 m_DataAccess.VerifyData(dtTableParam)
+                result = True
             End If
             Return result
         End Function
