@@ -159,6 +159,7 @@ Namespace Business
 
 
             m_TipoHorasDAL.VerifyData(dtExcel)
+            VerifyDataOK = True
 
             Return VerifyDataOK
 
