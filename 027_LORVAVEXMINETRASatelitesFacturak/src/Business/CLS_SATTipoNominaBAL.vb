@@ -159,6 +159,7 @@ Namespace Business
 
 
             m_TipoNominaDAL.VerifyData(dtExcel)
+            VerifyDataOK = True
 
             Return VerifyDataOK
 
