@@ -161,6 +161,7 @@ Namespace Business
 
 
             m_TipoOtroPagoDAL.VerifyData(dtExcel)
+            VerifyDataOK = True
 
             Return VerifyDataOK
 
