@@ -190,6 +190,7 @@ Namespace Business
                     Dim dt As DataTable = _ds.Tables(0)
 
                     m_DAL.VerifyData(dt)
+                    Return True
 
                 End If
             End If
