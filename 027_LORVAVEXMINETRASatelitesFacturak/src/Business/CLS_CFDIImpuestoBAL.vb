@@ -200,6 +200,7 @@ Public Class CLS_CFDIImpuestoBAL
 
             Dim dt As DataTable = ds.Tables(0)
             m_DAL.VerifyData(dt)
+            VerifyData = True
         End If
 
         Return VerifyData
