@@ -164,6 +164,7 @@ Public Class CLS_CFDIRegimenFiscalBAL
 
             Dim dt As DataTable = ds.Tables(0)
             m_DL.VerifyData(dt)
+            Return True
         End If
 
 
