@@ -263,6 +263,7 @@ Partial Friend Module FormLauncher
                     ' Flush pushes the written text into the MemoryStream before the report reads
                     ' its BaseStream.
                     lStream.Flush()
+                    lStream.BaseStream.Position = 0
                     Dim lRep As XtraReport = XtraReport.FromStream(lStream.BaseStream, True)
                     ' Both branches set the text, so a watermark saved in the layout never reaches
                     ' the PDF unchanged.
