@@ -639,7 +639,8 @@ Public Class CLS_eFacturacion
     Public Function UpdateOldVersionSteps() As Boolean
         Dim MyProduct As New CoreFoundation.Estuder.BusinessLayer.CLS_ProductInfo
         Dim MyProductInfo As CoreFoundation.Estuder.EntityObjects.CLS_ProductInfo = MyProduct.GetEntityObject
-        If String.Compare(MyProductInfo.EstuderVersion, "3.6.6.3") <= 0 Then
+        Dim MyVersion As Version = Nothing
+        If Not Version.TryParse(MyProductInfo.EstuderVersion, MyVersion) OrElse MyVersion <= New Version("3.6.6.3") Then
             Dim MenuBAL As New CoreFoundation.Estuder.BusinessLayer.CLS_MENU_FILE
             Dim mOptionInfo As New CoreFoundation.Estuder.EntityObjects.CLS_MenuOptionInfo
             mOptionInfo.FileFullPath = mDefaultFacturakExe
@@ -1084,7 +1085,7 @@ Public Class CLS_eFacturacion
     ''' <remarks></remarks>
     Private Shared Sub Install(ByVal InstallerFullPath As String, ByVal Parameters As String)
         Try
-            If System.IO.File.Exists(OpenSSLInstaller) Then
+            If System.IO.File.Exists(InstallerFullPath) Then
                 Using m_Process As New System.Diagnostics.Process
 
                     Dim m_ProcessSi As New System.Diagnostics.ProcessStartInfo(InstallerFullPath, Parameters)
@@ -1095,7 +1096,7 @@ Public Class CLS_eFacturacion
                     m_Process.WaitForExit()
                 End Using
             Else
-                Throw New Exception(String.Format("No fue posible encontrar el instalador del open SSL {0}", OpenSSLInstaller))
+                Throw New Exception(String.Format("No fue posible encontrar el instalador del open SSL {0}", InstallerFullPath))
             End If
         Catch ex As Exception
             Dim strError As String = String.Format("CLS_eFacturacion.InstallerFullPath: {0}", ex.Message)
