@@ -260,7 +260,7 @@ Namespace BusinessLayer
                 If ComprobanteInfo.ReceptorRfc = "XEXX010101000" Then Return False
 
                 If ComprobanteInfo.FechaTimbrado.AddHours(72) > Now Then Return False
-                Return False
+                Return True
             Catch ex As Exception
                 Throw New Exception(String.Format("RequiereAceptacion: {0}", ex.Message))
             End Try
@@ -703,8 +703,7 @@ Namespace BusinessLayer
                 ' and NINGUNO use the Edicom query with the general configuration user.
                 ' MFacturador calls a cancel method with the active certificate. The other listed
                 ' values use the InvoiceOne query with the PAC configuration. Any other value
-                ' leaves CfdiStatus Nothing; reading CfdiStatus.PAC below then throws and Tran is
-                ' rolled back.
+                ' leaves CfdiStatus Nothing, and the comprobante keeps the status it came in with.
                 Select Case gGeneralConfig.PSECFDIconsultas
                     Case LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital,
                          LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.NINGUNO
@@ -738,7 +737,7 @@ Namespace BusinessLayer
 
                     ' Enum.TryParse sets PSECFDICAN to the enum's default value when the PAC text
                     ' does not name a member.
-                    [Enum].TryParse(Of LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatus.PAC, ComprobanteInfo.PSECFDICAN)
+                    If CfdiStatus IsNot Nothing Then [Enum].TryParse(Of LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatus.PAC, ComprobanteInfo.PSECFDICAN)
                 Else
                     ConsultaSerieFolioInfo = m_SerieBAL.GetSerieFolio(SeriesDefault.ConsultasCancelacion, 0, Tran, False)
                     tmpSerieFolio = ConsultaSerieFolioInfo.NextFolio
@@ -753,7 +752,7 @@ Namespace BusinessLayer
                     .UUID_ = CancelacionInfo.UUID
                     .FolioSerie_ = ConsultaSerieFolioInfo.Serie
                     .FolioNumber_ = tmpSerieFolio
-                    [Enum].TryParse(Of LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatus.PAC, .PSECFDI_)
+                    If CfdiStatus IsNot Nothing Then [Enum].TryParse(Of LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatus.PAC, .PSECFDI_)
                 End With
 
                 If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of CLS_FacturasCancelacion_Info.DetailsInfo)
@@ -1732,6 +1731,7 @@ Namespace BusinessLayer
                         OperacionBAL.CheckFields(OperBookName)
                     End If
                 End If
+                Return True
             Catch ex As Exception
                 Throw New Exception($"VerifySeriesCancelacionEmitidas: {ex.Message}")
             End Try
@@ -1826,6 +1826,7 @@ Namespace BusinessLayer
                         OperacionBAL.CheckFields(OperBookName)
                     End If
                 End If
+                Return True
             Catch ex As Exception
                 Throw New Exception($"VerifySeriesCancelacionRecibidas: {ex.Message}")
             End Try
