@@ -184,7 +184,7 @@ Namespace BusinessLayer
                   ValidateCFD_Mx.Proxy = MyProxy
                 End If
               End If
-              dtResult = ValidateCFD_Mx.ValidateSATRequirementsWebService(eCFDDirection, sProcessedDirectory, ImportStatusCFD, dtCFDIn)
+              dtResult = ValidateCFD_Mx.ValidateSATRequirementsDetallado(eCFDDirection, sProcessedDirectory, ImportStatusCFD, dtCFDIn)
             End Using
         End Select
       Catch ex As Exception
