@@ -56,6 +56,7 @@ Public Class CLS_PermissionBAL
                 Prms.CreateSystemPermission(_SysId, FACTURAK_ACCESS.PAGAR_FACTURAS, "Pagar Facturas", False)
                 Prms.CreateSystemPermission(_SysId, FACTURAK_ACCESS.PAGAR_FACTURAJE, "Pagar x Facturaje", False)
                 Prms.CreateSystemPermission(_SysId, FACTURAK_ACCESS.CANCELACIONES_PENDIENTES, "Cancelaciones Pendientes", False)
+                Return True
             End If
         Catch ex As Exception
             Dim Error_ As String = String.Format("CLS_PermisionBAL.VerifyFacturakPermissions: {0}", ex.Message)
@@ -107,6 +108,7 @@ Public Class CLS_PermissionBAL
                 Prms.CreateSystemPermission(_SysId, VALIDANET_ACCESS.MARCAR_COMO_PAGADO, "Marcar Como Pagado", False)
                 Prms.CreateSystemPermission(_SysId, VALIDANET_ACCESS.PERMITIR_CANCELAR, "Permitir Cancelar", False)
                 Prms.CreateSystemPermission(_SysId, VALIDANET_ACCESS.VALIDAR_SAT, "Validar En SAT", False)
+                Return True
             End If
         Catch ex As Exception
             Dim Error_ As String = String.Format("CLS_PermisionBAL.VerifyValidaNETPermissions: {0}", ex.Message)
@@ -157,6 +159,7 @@ Public Class CLS_PermissionBAL
                 Prms.CreateSystemPermission(_SysId, GUARDAT_ACCESS.VER_COMPROBANTES_PROVEEDORES, "Ver Commprobantes Proveedores", True)
                 Prms.CreateSystemPermission(_SysId, GUARDAT_ACCESS.VER_COMPROBANTES_NOMINA, "Ver Comprobantes Nomina", True)
                 Prms.CreateSystemPermission(_SysId, GUARDAT_ACCESS.PERMITIR_CANCELAR_EN_SAT, "Permitir Cancelar en SAT", False)
+                Return True
             End If
         Catch ex As Exception
             Dim Error_ As String = String.Format("CLS_PermisionBAL.VerifyGuardataPermissions: {0}", ex.Message)
@@ -209,6 +212,7 @@ Public Class CLS_PermissionBAL
                 Prms.CreateSystemPermission(_SysId, AUDITANET_ACCESS.PERMITIR_LIMPIAR_BITACORA_SAT, "Permitir Limpiar Bitácora SAT", False)
                 Prms.CreateSystemPermission(_SysId, AUDITANET_ACCESS.AUDITORIA_NOMINA, "Auditar Nomina", True)
                 Prms.CreateSystemPermission(_SysId, AUDITANET_ACCESS.MONITOR_SOLICITUD_SAT, "Abrir Monitor Solicitudes SAT", True)
+                Return True
             End If
         Catch ex As Exception
             Dim Error_ As String = String.Format("CLS_PermisionBAL.VerifyAuditaNetPermissions: {0}", ex.Message)
