@@ -350,8 +350,8 @@ Namespace BusinessLayer
                         OperacionInfo.Retenciones.CertificadoSAT = cfdInfoHandler.TimbreFiscalDigital.noCertificadoSAT
                         OperacionInfo.Retenciones.SelloSAT = cfdInfoHandler.TimbreFiscalDigital.selloSAT
                         ' With SaveComprobante False, the stamp data is only set on the shared
-                        ' entity. Nothing is committed, and no status or QR code is written to the
-                        ' book.
+                        ' entity. The transaction is rolled back, and no status or QR code is written
+                        ' to the book.
                         If SaveComprobante Then
 
 
@@ -383,6 +383,9 @@ Namespace BusinessLayer
                             Else
                                 SerieBAL.NotifyCantidadFolios(Folio, SerieFolioInfo, config)
                             End If
+                        Else
+                            m_SqlCommand.RollBackTransaction()
+                            m_SqlCommand.Dispose()
                         End If
 
 
@@ -411,6 +414,13 @@ Namespace BusinessLayer
                 End Try
 
             Catch ex As Exception
+                If Not m_SqlCommand Is Nothing AndAlso Not m_SqlCommand.Transaction Is Nothing Then
+                    Try
+                        m_SqlCommand.RollBackTransaction()
+                        m_SqlCommand.Dispose()
+                    Catch ex1 As Exception
+                    End Try
+                End If
 
                 ' The outer handler also receives exceptions rethrown by the inner one, so callers
                 ' always see a single wrapped message. The original exception is not kept as
@@ -507,9 +517,9 @@ Namespace BusinessLayer
 
                     retencion.Periodo = New CFDLib.Entities.Retenciones.PeriodoEntity()
                     With retencion.Periodo
-                        .Ejerc = If(m_DataSetInfo.HeaderTable.Rows(0)("Ejercicio") IsNot DBNull.Value, m_DataSetInfo.HeaderTable.Rows(0)("Ejercicio"), 1)
+                        .Ejerc = If(m_DataSetInfo.HeaderTable.Rows(0)("Ejercicio") IsNot DBNull.Value, m_DataSetInfo.HeaderTable.Rows(0)("Ejercicio"), 2004)
                         .MesIni = If(m_DataSetInfo.HeaderTable.Rows(0)("Mesinicial") IsNot DBNull.Value, m_DataSetInfo.HeaderTable.Rows(0)("Mesinicial"), 1)
-                        .MesFin = If(m_DataSetInfo.HeaderTable.Rows(0)("MesFinal") IsNot DBNull.Value, m_DataSetInfo.HeaderTable.Rows(0)("MesFinal"), 2004)
+                        .MesFin = If(m_DataSetInfo.HeaderTable.Rows(0)("MesFinal") IsNot DBNull.Value, m_DataSetInfo.HeaderTable.Rows(0)("MesFinal"), 1)
                     End With
 
                     retencion.Totales = New CFDLib.Entities.Retenciones.TotalesEntity()
