@@ -36,6 +36,22 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
+    Public Sub TheOldVersionsStepLeavesTheClientsOptionOfANewerEstuderAlone()
+        ' Estuder 3.6.10.0, newer than the 3.6.6.3 the step is for, and the option that opens eFacturas' clients.
+        Dim Estuder As String = LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString
+        Dim Installed As String = CStr(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar("SELECT EstuderVersion FROM PRODUCT_INFO", Estuder))
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE PRODUCT_INFO SET EstuderVersion = '3.6.10.0'", Estuder)
+        Dim Menus As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU()
+        Menus.CreateMenuOption(Menus.CreateMenuItem(0, "Clientes", "", "eFacturas"), "Clientes", "", "EXE", "eFacturas.exe", "&USR &PASS BA", Nothing, "", "eFacturas")
+        Try
+            Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion().UpdateOldVersionSteps()
+            Assert.Single(New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU_FILE().FindBy(New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_MenuOptionInfo With {.FileFullPath = "eFacturas.exe", .Parameters = "&USR &PASS BA"}, False))
+        Finally
+            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE PRODUCT_INFO SET EstuderVersion = '" & Installed & "'", Estuder)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheReceiptTypesStepAddsTheBooksColumnsAndWritesTheDefaultTypesOnce()
         ' As the installers call it, twice. (It stops later, at the payment receipt's report attachment: see the README.)
         For Run As Integer = 1 To 2
