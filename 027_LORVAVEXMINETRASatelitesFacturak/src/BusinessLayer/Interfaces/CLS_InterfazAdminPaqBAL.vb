@@ -44,7 +44,7 @@ Namespace BusinessLayer.Interfaces
                 TemplateFields.Description = "Nombre DBF"
                 TemplateFields.Documentation = "Nombre DBF"
                 TemplateFields.FieldName = "cuenta_xml_dbf"
-                TemplateFields.FieldType = "Password"
+                TemplateFields.FieldType = "String"
                 TemplateFields.isMandatory = True
                 TemplateFields.Length = 50
                 TemplateFields.Letter = "A"
