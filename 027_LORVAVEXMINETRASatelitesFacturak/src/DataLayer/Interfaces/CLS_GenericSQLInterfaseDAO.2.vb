@@ -156,8 +156,8 @@ Namespace DataLayer.Interfaces
                                                 ' An empty value leaves Subdivision at its default.
                                                 If dtEncabezado.Rows(0)("SUBDIVISION").ToString.Trim <> String.Empty Then .Subdivision = Convert.ToInt32(dtEncabezado.Rows(0)("SUBDIVISION").ToString.Trim())
                                                 .Observaciones = dtEncabezado.Rows(0)("OBSERVACIONES").ToString.Trim()
-                                                .TipoCambioUSD = IIf(dtEncabezado.Rows(0)("TIPCAMB_USD").ToString.Trim() <> String.Empty, Convert.ToDecimal(dtEncabezado.Rows(0)("TIPCAMB_USD").ToString.Trim()), 0)
-                                                .TotalUSD = IIf(dtEncabezado.Rows(0)("TOTAL_DOLARES").ToString.Trim() <> String.Empty, Convert.ToDecimal(dtEncabezado.Rows(0)("TOTAL_DOLARES").ToString.Trim()), 0)
+                                                .TipoCambioUSD = If(dtEncabezado.Rows(0)("TIPCAMB_USD").ToString.Trim() <> String.Empty, Convert.ToDecimal(dtEncabezado.Rows(0)("TIPCAMB_USD").ToString.Trim()), 0D)
+                                                .TotalUSD = If(dtEncabezado.Rows(0)("TOTAL_DOLARES").ToString.Trim() <> String.Empty, Convert.ToDecimal(dtEncabezado.Rows(0)("TOTAL_DOLARES").ToString.Trim()), 0D)
 
                                                 .Emisor.Curp = dtEncabezado.Rows(0)("CURP_EMISOR").ToString.Trim()
 
