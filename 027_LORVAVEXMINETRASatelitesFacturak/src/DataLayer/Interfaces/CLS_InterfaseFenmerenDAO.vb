@@ -331,8 +331,8 @@ Public Partial Class CLS_InterfaseFenmerenDAO
                                                             .Incoterm = det(8).Trim
                                                             If Not String.IsNullOrEmpty(det(9).Trim) Then .Subdivision = Convert.ToInt32(det(9).Trim)
                                                             .Observaciones = det(10).Trim
-                                                            .TipoCambioUSD = IIf(Not String.IsNullOrEmpty(det(11).Trim), Convert.ToDecimal(det(11).Trim), 0)
-                                                            .TotalUSD = IIf(Not String.IsNullOrEmpty(det(12).Trim), Convert.ToDecimal(det(12).Trim), 0)
+                                                            .TipoCambioUSD = If(Not String.IsNullOrEmpty(det(11).Trim), Convert.ToDecimal(det(11).Trim), 0D)
+                                                            .TotalUSD = If(Not String.IsNullOrEmpty(det(12).Trim), Convert.ToDecimal(det(12).Trim), 0D)
 
                                                             .Emisor = New CLS_Emisor()
                                                             .Emisor.Curp = det(13).Trim
