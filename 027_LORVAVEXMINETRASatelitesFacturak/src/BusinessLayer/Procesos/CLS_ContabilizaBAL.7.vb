@@ -142,11 +142,11 @@ Partial Public Class CLS_ContabilizaBAL
             Dim IdCaptura As Integer = ObtenIdCapturaDePoliza()
             ' This must run before the date check because it loads MesProceso and AnioProceso.
             Call CargaMesAñoProceso()
-            ' A date outside the process period passes only if its year is later, or its month is
-            ' not earlier than the process month. With period 5/2024, 3/2024 throws and 7/2024
-            ' passes.
+            ' A date outside the process period passes only if its year is later, or it is in the
+            ' process year and its month is not earlier than the process month. With period
+            ' 5/2024, 3/2024 and 8/2023 throw and 7/2024 passes.
             If Month(FechaPoliza) <> MesProceso OrElse Year(FechaPoliza) <> AnioProceso Then
-                If Year(FechaPoliza) > AnioProceso OrElse (Year(FechaPoliza) <= AnioProceso AndAlso Month(FechaPoliza) >= MesProceso) Then
+                If Year(FechaPoliza) > AnioProceso OrElse (Year(FechaPoliza) = AnioProceso AndAlso Month(FechaPoliza) >= MesProceso) Then
                 Else
                     Throw New Exception("La fecha de Poliza es diferente al Mes Proceso " & MesProceso & " o al Año Proceso " & AnioProceso & ". Verifique esto por favor.")
                 End If
