@@ -518,7 +518,7 @@ Public Class CLS_ContabilizaBAL
                 End If
                 Dim lMoneda As String = IIf(IsDBNull(lRowFact("Moneda")), String.Empty, lRowFact("Moneda"))
                 ' The exchange rate here also becomes the text stored in Paridad.
-                Dim lDivision As Double = IIf(IsDBNull(lRowFact("Tipocambio")), String.Empty, lRowFact("Tipocambio"))
+                Dim lDivision As Double = IIf(IsDBNull(lRowFact("Tipocambio")), 1, lRowFact("Tipocambio"))
 
                 ' Converts the amount by the exchange rate before posting. With 1700 and
                 ' Tipocambio 17 the supplier line carries 100, and that same figure is stored in
@@ -647,7 +647,7 @@ Public Class CLS_ContabilizaBAL
                     dbl = lRowFact("IVA_retenido") + dblPropina
                 End If
                 Dim lMoneda As String = IIf(IsDBNull(lRowFact("Moneda")), String.Empty, lRowFact("Moneda"))
-                Dim lDivision As Double = IIf(IsDBNull(lRowFact("Tipocambio")), String.Empty, lRowFact("Tipocambio"))
+                Dim lDivision As Double = IIf(IsDBNull(lRowFact("Tipocambio")), 1, lRowFact("Tipocambio"))
 
                 Dim dblMoneda As Double = 0
                 ' Splits the amount by currency. dblMoneda is the amount divided by Tipocambio,
