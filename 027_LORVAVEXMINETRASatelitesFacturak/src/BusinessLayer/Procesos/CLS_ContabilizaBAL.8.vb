@@ -87,7 +87,7 @@ Partial Public Class CLS_ContabilizaBAL
 
             '/* Si el sistema obtendrá la información de depto y servicio de la factura, se debe contar con columnas en la tabla de Cuentas por Cobrar
             Dim FacturaVista As CLS_Book_Document = ObtenInfoFACTURA(FolioFactura, SerieFactura)
-            Dim FacturasBAL As New Aldevia.CLS_ContabilizaBAL()
+            Dim FacturasBAL As New Aldevia.CLS_ContabilizaBAL With {.ConnectionString = Me.ConnectionString}
 
             Dim DepartoFAC As String = String.Empty
             Dim ServicioFAC As String = String.Empty
