@@ -220,6 +220,8 @@ Public Class CLS_ImportTxtFileBAL
                 End If
             Catch ex As Exception
                 Throw New Exception(ex.Message)
+            Finally
+                If Reader IsNot Nothing Then Reader.Close()
             End Try
         End If
         Return result
@@ -295,6 +297,8 @@ Public Class CLS_ImportTxtFileBAL
                 ' archiving the file.
                 Throw New Exception("error de uuid GetStringValue(HeaderData, 1) " + ex.Message)
 
+            Finally
+                If Reader IsNot Nothing Then Reader.Close()
             End Try
 
         End If
@@ -326,9 +330,8 @@ Public Class CLS_ImportTxtFileBAL
     End Function
 
     ''' <summary>
-    ''' Commas are removed as thousands separators before Val, so "1,234.50" gives 1234.50. Val
-    ''' reads only the leading number and ignores the rest: "12abc" gives 12 and blank gives 0,
-    ''' without an error.
+    ''' Commas are removed as thousands separators before Val, so "1,234.50" gives 1234.50. Blank
+    ''' gives 0, and text that is not a number, such as "12abc", raises.
     ''' </summary>
     Public Function GetDecimalValue(DataArray As String(), Position As Integer) As Decimal
         Try
@@ -340,7 +343,7 @@ Public Class CLS_ImportTxtFileBAL
                         value = value.Replace(",", "")
                     End If
 
-                    If (IsNumeric(Val(value))) Then
+                    If String.IsNullOrWhiteSpace(value) OrElse IsNumeric(value) Then
                         Return CDec(Val(value.ToString.Trim))
                     Else
                         Throw New Exception(String.Format("El valor especificado en la posición [{0}] no es numérica.", Position))
@@ -529,6 +532,8 @@ Public Class CLS_ImportTxtFileBAL
                 End If
             Catch ex As Exception
                 Throw New Exception(ex.Message)
+            Finally
+                If Reader IsNot Nothing Then Reader.Close()
             End Try
         End If
         Return result
