@@ -178,10 +178,9 @@ Public Class CLS_ImportTHRowFromViewBAL
                     ' Commas are dropped as thousands separators before parsing, so "1,234.50"
                     ' becomes 1234.5.
                     If Not String.IsNullOrEmpty(Value) Then Value = Value.Replace(",", "")
-                    ' Val reads leading digits and stops at the first other character, giving 0
-                    ' when there are none. For example, "12abc" yields 12 and an empty field
-                    ' yields 0.
-                    If IsNumeric(Val(Value)) Then
+                    ' An empty field yields 0; text that is not a number, such as "12abc",
+                    ' raises.
+                    If String.IsNullOrWhiteSpace(Value) OrElse IsNumeric(Value) Then
                         ' Val returns a Double, which is converted to Decimal on return.
                         Return Val(Value.ToString.Trim)
                     Else
