@@ -407,6 +407,7 @@ Namespace BusinessLayer
                             Catch ex1 As Exception
                             End Try
                         End If
+                        m_SqlCommand = Nothing
                     End If
                     Throw ex
 
