@@ -376,7 +376,7 @@ Namespace Business
             Recibo(FieldName.Departamento) = InvoiceEntity.Departamento
             Recibo(FieldName.CLABE) = InvoiceEntity.Clabe
             Recibo(FieldName.Banco) = InvoiceEntity.Banco
-            ' Here the replacement is the full date 1 January 1754.
+            ' The start date gets the same replacement.
             Recibo(FieldName.FechaInicioRelLaboral) = IIf(InvoiceEntity.FechaInicioRelLaboral.Year < 1753, New DateTime(1754, 1, 1), InvoiceEntity.FechaInicioRelLaboral)
             Recibo(FieldName.Antiguedad) = InvoiceEntity.Antiguedad
             Recibo(FieldName.Puesto) = InvoiceEntity.Puesto
