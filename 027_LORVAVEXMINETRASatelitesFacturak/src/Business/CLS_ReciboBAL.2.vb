@@ -12,7 +12,7 @@ Namespace Business
                                                ByVal Comprobante As Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante,
                                                ByVal UUID As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
             ' Rows go into HeaderTable in a fixed order: subcontracting entries, deductions, each
-            ' perception followed by its overtime, JPR and SI rows, then other payments, then
+            ' perception followed by its overtime, then the JPR and SI rows, other payments and
             ' disabilities.
             Dim ds As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
             Dim oNomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity
