@@ -369,6 +369,7 @@ Public Class CLS_RetencionesBAL
                     Catch
                         'Intencionalmente se ignora la excepción
                     End Try
+                    SqlCmd = Nothing
                 End If
                 Throw ex
             End Try
