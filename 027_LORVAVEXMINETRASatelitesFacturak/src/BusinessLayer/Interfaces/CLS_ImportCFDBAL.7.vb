@@ -276,8 +276,8 @@ Namespace BusinessLayer.Interfaces
 
                     bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Information, p.a(917218424))
                 End If
-                ' Any exception is swallowed and the result stays False. True is also returned
-                ' when ProcessedDirectory is empty and nothing was moved.
+                ' Any exception is written to the console and the result stays False. True is
+                ' also returned when ProcessedDirectory is empty and nothing was moved.
                 result = True
             Catch ex As Exception
                 Console.WriteLine(ex.ToString())
