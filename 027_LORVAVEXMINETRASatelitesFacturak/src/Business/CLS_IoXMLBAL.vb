@@ -501,7 +501,7 @@ Namespace Business
                     BitacoraInfo.Evento = "Importado Web"
 
                     ' For web imports a failed row is raised again as an exception carrying the
-                    ' stored message, after it is saved to the log. The Save at the end of the block is
+                    ' stored message, once it is logged. The Save at the end of the block is
                     ' then skipped, Id_Bitacora stays unset and no row is returned.
                     If Not IsDBNull(actRow("_Status")) AndAlso actRow("_Status") = 2 Then
                         If Not IsDBNull(actRow("Message")) AndAlso Not String.IsNullOrEmpty(actRow("Message")) Then
