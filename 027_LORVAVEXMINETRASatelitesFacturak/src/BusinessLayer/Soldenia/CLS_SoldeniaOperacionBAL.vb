@@ -210,9 +210,9 @@ Namespace BusinessLayer.Soldenia
                         ' The library receives TempPath with "0" appended as its working path.
                         Dim Path As String = String.Format("{0}0", TempPath)
                         Dim CfdEntityResult As CFDLib.Entities.CfdEntity = cfd.GeneraFacturaEx(cLib_Certificado, cLib_Folio, cfdComprobante, Cadena, Path)
-                        'Asignamos la hora correcta al comprobante
-                        If Not CfdEntityResult Is Nothing Then CfdEntityResult.Fecha = cfdComprobante.Fecha
                         If Not CfdEntityResult Is Nothing Then
+                            'Asignamos la hora correcta al comprobante
+                            CfdEntityResult.Fecha = cfdComprobante.Fecha
                             Dim ComprobanteInfo As New CLS_ComprobanteInfo
                             ComprobanteInfo.CertificateSerialNumber = CfdEntityResult.NoCertificado
                             ComprobanteInfo.CFDXML = CfdEntityResult.CFDXML.Trim

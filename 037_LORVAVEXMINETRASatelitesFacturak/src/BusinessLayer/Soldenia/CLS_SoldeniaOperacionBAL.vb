@@ -235,8 +235,8 @@ Namespace BusinessLayer.Soldenia
                         ' voucher's folio comes from it, or from the order number for the licenses
                         ' above.
                         Dim Document = CFD.GeneraFacturaEx(oCertificado, oFoliosEntity, comprobante, lorvavexKeyFile, xmlFactura)
-                        If Not Document Is Nothing Then Document.Fecha = comprobante.Fecha
                         If Not Document Is Nothing Then
+                            Document.Fecha = comprobante.Fecha
 
                             ComprobanteInfo = New CLS_ComprobanteInfo
                             ComprobanteInfo.CertificateSerialNumber = Document.NoCertificado
