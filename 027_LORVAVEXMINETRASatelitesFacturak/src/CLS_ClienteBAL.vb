@@ -3,6 +3,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation
 
 Public Class CLS_ClienteBAL
     Private dao As CLS_ClienteDAO
+    Private _connectionString As String = Nothing
     Public ApplicationPath As String = String.Empty
 
     Public Sub New()
@@ -14,9 +15,18 @@ Public Class CLS_ClienteBAL
             Return dao.ConnectionString
         End Get
         Set(ByVal value As String)
+            _connectionString = value
             dao.ConnectionString = value
         End Set
     End Property
+
+    Private Function NewDao() As CLS_ClienteDAO
+        Dim d As New CLS_ClienteDAO
+        If _connectionString IsNot Nothing Then
+            d.ConnectionString = _connectionString
+        End If
+        Return d
+    End Function
 
     ''' <summary>
     ''' Guarda o actualiza un cliente, primero tratando de localizarlo por Rfc, si existe
@@ -29,7 +39,7 @@ Public Class CLS_ClienteBAL
         Try
             Dim rowCount As Integer
 
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             If Save_His_Clientes(ClienteInfo, String.Empty) Then
                 'Existe, entonces actualiza
                 Dim p As CLS_ClienteInfo = dao.GetClienteByRfc(ClienteInfo.Rfc)
@@ -54,7 +64,7 @@ Public Class CLS_ClienteBAL
         Try
             Dim rowCount As Integer
 
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             If Save_His_Clientes(ClienteInfo, String.Empty) Then
                 'Existe, entonces actualiza
                 rowCount = dao.Update(ClienteInfo, String.Empty)
@@ -81,7 +91,7 @@ Public Class CLS_ClienteBAL
         Try
             Dim rowCount As Integer
 
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             If ClienteInfo.Rfc.Trim() <> String.Empty Then
                 If Not Save_His_Clientes(ClienteInfo, String.Empty) Then
                     'Agreagar Nombre Comercial del Cliente.....
@@ -95,7 +105,8 @@ Public Class CLS_ClienteBAL
                 End If
             End If
             Return rowCount
-        Catch
+        Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -110,7 +121,7 @@ Public Class CLS_ClienteBAL
         Try
             Dim rowCount As Integer
 
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             If dao.GetClienteByClave(ClienteInfo.ClaveCliente) Is Nothing Then
                 PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Inserta cliente nuevo" + ClienteInfo.Rfc.ToString, "facturacion", EventLogEntryType.Information, "12")
                 ClienteInfo.NombreComercial = IIf(ClienteInfo.NombreComercial.Trim = String.Empty, ClienteInfo.RazonSocial, ClienteInfo.NombreComercial)
@@ -119,7 +130,8 @@ Public Class CLS_ClienteBAL
                 PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Inserta cliente nuevo" + ClienteInfo.Rfc.ToString + " , resultado: " + CStr(rowCount), "facturacion", EventLogEntryType.Information, "12")
             End If
             Return rowCount
-        Catch
+        Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -140,7 +152,7 @@ Public Class CLS_ClienteBAL
             myClienteDB.RazonSocial = ClienteInfo.RazonSocial
             myClienteDB.DomicilioFical = ClienteInfo.DomicilioFical
 
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
 
             If dao.FindBy(myClienteDB) Is Nothing Then
                 PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Inserta cliente nuevo" + ClienteInfo.Rfc.ToString, "facturacion", EventLogEntryType.Information, "12")
@@ -148,7 +160,8 @@ Public Class CLS_ClienteBAL
                 PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Inserta cliente nuevo" + ClienteInfo.Rfc.ToString + " , resultado: " + CStr(rowCount), "facturacion", EventLogEntryType.Information, "12")
             End If
             Return rowCount
-        Catch
+        Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -246,7 +259,7 @@ Public Class CLS_ClienteBAL
         Try
             Dim newClientId As Integer
 
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             If Not Save_His_Clientes(ClienteInfo, remoteConnection) Then
                 'Agreagar Nombre Comercial del Cliente.....
                 ClienteInfo.NombreComercial = IIf(ClienteInfo.NombreComercial.Trim = String.Empty, ClienteInfo.RazonSocial, ClienteInfo.NombreComercial)
@@ -262,7 +275,8 @@ Public Class CLS_ClienteBAL
                 dao.InsertEndUser(EndUser, remoteConnection)
             End If
             Return newClientId
-        Catch
+        Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -271,7 +285,7 @@ Public Class CLS_ClienteBAL
     ''' Resumen		: Obtiene un cliente por su clave de cliente
     Public Function GetClienteByClave(ByVal ClaveCliente As String) As CLS_ClienteInfo
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.GetClienteByClave(ClaveCliente)
         Catch ex As System.Exception
             Throw ex
@@ -283,7 +297,7 @@ Public Class CLS_ClienteBAL
     ''' Resumen		: Obtiene un cliente por su clave de referencia
     Public Function GetClienteByReferencia(ByVal Referencia As String) As CLS_ClienteInfo
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.GetClienteByReferencia(Referencia)
         Catch ex As System.Exception
             Throw ex
@@ -292,7 +306,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfc(ByVal RFC As String) As CLS_ClienteInfo
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.GetClienteByRfc(RFC)
         Catch ex As System.Exception
             Throw ex
@@ -301,7 +315,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfcNum_Doc(ByVal RFC As String, ByVal NumeroDocumento As String) As CLS_ClienteInfo
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.GetClienteByRfc(RFC, NumeroDocumento)
         Catch ex As System.Exception
             Throw ex
@@ -318,7 +332,7 @@ Public Class CLS_ClienteBAL
     Private Function Save_His_Clientes(ByVal ClienteInfo As CLS_ClienteInfo, ByVal Remote_Connection_String As String) As Boolean
         Try
             Dim Cliente_DB As CLS_ClienteInfo
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
 
             'No puede haber dos clientes iguales, verifica que el cliente que se este ingresando
             'no exista previamente
@@ -360,7 +374,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetCatalogoDeClientes() As DataTable
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.GetCatalogoDeClientes()
         Catch ex As Exception
             Throw ex
@@ -437,6 +451,9 @@ Public Class CLS_ClienteBAL
                     _BTN_Info.ProcessType = 1
                     _BTN_Info.UpdateAfterExecution = False
                     BTN_Id = _BTN_BAL.Save(_BTN_Info)
+                    If String.IsNullOrEmpty(icoFullPath) Then
+                        icoFullPath = GenerateIconFromRes("eBook_Finance.jpg")
+                    End If
                     If Not String.IsNullOrEmpty(icoFullPath) Then
                         If System.IO.File.Exists(icoFullPath) Then
                             _BTN_BAL.UploadIconImageFile(BTN_Id, icoFullPath, ProcLorvavex.GLOBAL.gUsuario.Iniciales)
@@ -513,7 +530,11 @@ Public Class CLS_ClienteBAL
                 Case Else
                     Return String.Empty
             End Select
-            icoBitmap.Save(imagenes_ico_fullname)
+            Try
+                icoBitmap.Save(imagenes_ico_fullname)
+            Finally
+                icoBitmap.Dispose()
+            End Try
             Return imagenes_ico_fullname
         Catch ex As Exception
             Throw ex
@@ -527,7 +548,7 @@ Public Class CLS_ClienteBAL
     ''' </summary>
     Public Sub VerifyValidaCtaContable()
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             dao.VerifyValidaCtaContable()
         Catch ex As Exception
             Throw ex
@@ -536,7 +557,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfc(ByVal RFC As String, ByVal IDCliente As Integer) As CLS_ClienteInfo
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.GetClienteByRfc(RFC, IDCliente)
         Catch ex As Exception
             Throw ex
@@ -545,7 +566,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfcClave(ByVal RFC As String, ByVal IDCliente As Integer) As CLS_ClienteInfo
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.GetClienteByRfcClave(RFC, IDCliente)
         Catch ex As Exception
             Throw ex
@@ -554,7 +575,7 @@ Public Class CLS_ClienteBAL
 
     Public Function UpdateClientEmail(ByVal Id As Integer, ByVal Email As String) As Object
         Try
-            dao = New CLS_ClienteDAO
+            dao = NewDao()
             Return dao.UpdateClientEmail(Id, Email)
         Catch ex As Exception
             Throw ex
