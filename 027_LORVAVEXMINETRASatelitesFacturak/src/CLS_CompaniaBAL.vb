@@ -94,9 +94,9 @@ Public Class CLS_CompaniaBAL
 						' "Razon_social" in the company book template, or the lookup columns
 						' will not line up with the book's fields.
 						helpField.Field2 = "Razon_social"
-						' The query is built from the book's numeric Id, so the help can only
-						' be created after the book has been stored and has a positive Id.
-						helpField.Code = "select ID, Razon_Social from " + bookInfo.Id.ToString()
+						' The query is built from the book's header table, and the help is only
+						' created after the book has been stored and has a positive Id.
+						helpField.Code = "select ID, Razon_Social from " + bookInfo.HeaderTableName
 						helpField.Header1 = "ID"
 						helpField.Header2 = "Razon social"
 						helpField.TableName = bookInfo.HeaderTableName
