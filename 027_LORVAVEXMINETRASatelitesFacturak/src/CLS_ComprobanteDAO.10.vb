@@ -197,7 +197,7 @@ Partial Public Class CLS_ComprobanteDAO
             Return ExecuteDatatable(sqlQuery.ToString(), Nothing, Nothing)
 
         Catch ex As Exception
-            Return GetComprobantesPendientesEnvioTableSS()
+            Throw ex
         End Try
 
     End Function
@@ -320,7 +320,7 @@ Partial Public Class CLS_ComprobanteDAO
                 Dim TableCVE As String = String.Format(",[{0}].[claveCliente]     AS CveCliente ", "NSF005_CLIENTES")
                 Dim TableUUID As String = String.Format(",[{0}].[uuid]    AS uuid ", "NSF054_RFCEmisores")
 
-                sqlQuery = sqlQuery & String.Format("SELECT  vw_ComprobantesEmitidos33{0}.*{2}{5}{3}{4}{6} FROM vw_ComprobantesEmitidos33{0} INNER JOIN [NSF005_CLIENTES] ON [vw_ComprobantesEmitidos33{0}].ClientId = [NSF005_CLIENTES].[RFCCliente] WHERE [vw_ComprobantesEmitidos33{0}].clientId = '{1}' {5}", strTableID, Replace(ClientRFC, "'", "''"), TableName, TableCVE, TableCFD, SQLSearch, TableUUID)
+                sqlQuery = sqlQuery & String.Format("SELECT  vw_ComprobantesEmitidos33{0}.*{2}{3}{4}{6} FROM vw_ComprobantesEmitidos33{0} INNER JOIN [NSF005_CLIENTES] ON [vw_ComprobantesEmitidos33{0}].ClientId = [NSF005_CLIENTES].[RFCCliente] WHERE [vw_ComprobantesEmitidos33{0}].clientId = '{1}' {5}", strTableID, Replace(ClientRFC, "'", "''"), TableName, TableCVE, TableCFD, SQLSearch, TableUUID)
                 sqlQuery = sqlQuery & IIf(NumberOfTables > ContTable, String.Format("{0} ", gSQLSeparateQuery), String.Empty)
                 ContTable += 1
             Next
