@@ -116,13 +116,14 @@ Partial Public Class CLS_ComprobanteDAO
                             "EMISION", FechaIniAux.Year.ToString("00"), FechaIniAux.Month.ToString("00"))
                         FechaIniAux = FechaIniAux.AddMonths(1)
                     Loop
-                    QLibros = QLibros.Substring(0, QLibros.Length - 1)
+                    If QLibros = String.Empty Then Return Table
+                    QLibros = QLibros.Substring(0, QLibros.Length - " UNION ALL ".Length)
                     Query = String.Format("{0}", QLibros)
                     TablasLibros = SqlHelper.ExecuteDatatable(Query, ConnectionString)
                     If TablasLibros IsNot Nothing AndAlso TablasLibros.Rows.Count > 0 Then
                         Query = String.Empty
                         For Each row As DataRow In TablasLibros.Rows
-                            TablaLibro = String.Format("V_CFDIEMISION{0}", row("ID").ToString)
+                            TablaLibro = String.Format("V_CFDI{0}", row("NOMBRE_TABLA").ToString)
                             Query += String.Format("SELECT * FROM {0} WHERE FECHA_INGRESO BETWEEN '{1}' AND '{2}'", _
                                 TablaLibro, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.ToString("yyyy-MM-dd"))
                             Query += " UNION "
@@ -334,9 +335,9 @@ Partial Public Class CLS_ComprobanteDAO
                 TablaLibro = oMAESTRA.GetHeaderTableName(idSerie)
                 If isCONTABILIDAD Then
                     If TodosLosUsuarios Then
-                        Query &= String.Format("SELECT *, '{0}' AS BOOK_NAME FROM {0} WHERE ESTADO_ID =38 AND (SERIE = '{1}' OR ( ALTA = '{2}' AND ESTADO_ID = 38) ) ", TablaLibro, TablaSeries, [GLOBAL].gUsuario.Login, TablaSucursales)
+                        Query &= String.Format("SELECT *, '{0}' AS BOOK_NAME FROM {0} WHERE ESTADO_ID =38 AND (SERIE IN (SELECT SERIE FROM {1}) OR ( ALTA = '{2}' AND ESTADO_ID = 38) ) ", TablaLibro, TablaSeries, [GLOBAL].gUsuario.Login, TablaSucursales)
                     Else
-                        Query &= String.Format("SELECT *, '{0}' AS BOOK_NAME  FROM {0} WHERE ESTADO_ID =38 AND (SERIE = '{1}' OR ( ALTA = '{2}' AND ESTADO_ID = 38) ) ", TablaLibro, TablaSeries, [GLOBAL].gUsuario.Login)
+                        Query &= String.Format("SELECT *, '{0}' AS BOOK_NAME  FROM {0} WHERE ESTADO_ID =38 AND (SERIE IN (SELECT SERIE FROM {1}) OR ( ALTA = '{2}' AND ESTADO_ID = 38) ) ", TablaLibro, TablaSeries, [GLOBAL].gUsuario.Login)
                     End If
                 Else
                     If TodosLosUsuarios Then
@@ -470,6 +471,7 @@ Partial Public Class CLS_ComprobanteDAO
             Try
                 Table = ExecuteDatatable(Query, Nothing, Nothing)
             Catch ex As Exception
+                Throw
             End Try
 
             Return Table
