@@ -27,7 +27,7 @@ Partial Public Class CLS_ComprobanteDAO
             For Each dr As DataRow In dtt.Rows
                 Dim currentTableNum As Integer = dr("TABLA")
                 Dim detailTableName As String = voMaestra.GetHeaderTableName(currentTableNum)
-                strSQL += String.Format(" INNER JOIN {0}D {0}D ON {0}D.{1:s} = MAESTRA.FICHA_ID", detailTableName)
+                strSQL += String.Format(" INNER JOIN {0}D {0}D ON {0}D.{1:s} = MAESTRA.FICHA_ID", detailTableName, JOIN_COLUMN_FOR_DETAIL)
                 strSQL &= IIf(rowCount > index, String.Format(JOIN_NEXT_TABLE, TBL_CFDi_FACTURAK, tableName), String.Empty)
                 index += 1
             Next
