@@ -734,7 +734,7 @@ Partial Public Class CLS_ComprobanteDAO
                 .Nombre = fieldName
                 .O_Num = "1"c
                 .Oculto = "0"
-                .OrdenCalculo = 1
+                .OrdenCalculo = 3
                 .Plantilla = TemplateId
                 .SoloLectura = "1"
                 .Tab_Bng = 0
