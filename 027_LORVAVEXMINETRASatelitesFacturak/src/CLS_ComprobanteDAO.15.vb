@@ -251,7 +251,7 @@ Partial Public Class CLS_ComprobanteDAO
 
         Catch
 
-            Return 0
+            Throw
 
         End Try
 
@@ -318,7 +318,7 @@ Partial Public Class CLS_ComprobanteDAO
             If Data Is Nothing Then Return Cresfact
 
             If (Data.Rows.Count > 0) Then
-                Cresfact = Convert.ToString(Data.Rows(0)("NUMSERIES")) + "-" + Convert.ToString(Data.Rows(0)("NUMFOLIO")) + "-" + Data.Rows(0)("NUMDOC") + Data.Rows(0)("NUMDOC") + "-" + Convert.ToString(Data.Rows(0)("NUMCONTROL"))
+                Cresfact = Convert.ToString(Data.Rows(0)("NUMSERIES")) + "-" + Convert.ToString(Data.Rows(0)("NUMFOLIO")) + "-" + Convert.ToString(Data.Rows(0)("NUMDOC")) + "-" + Convert.ToString(Data.Rows(0)("NUMCONTROL"))
 
             End If
 
