@@ -34,18 +34,19 @@ Partial Public Class CLS_ComprobanteDAO
                 End If
             End If
             ClientRFC = Replace(ClientRFC, "'", "''")
-            Query = String.Format("Select [{0}].Id from [{0}] Where {1} ", ComprobanteTableName, String.Format(" cu_ClienteRFC='{0}'", ClientRFC))
+            Query = String.Format("Select [{0}].Id, [{0}].cu_ClienteRFC from [{0}] Where {1} ", ComprobanteTableName, String.Format(" cu_ClienteRFC='{0}'", ClientRFC))
             Dim dtCLientes As DataTable = ExecuteDatatable(Query, Nothing, Nothing)
             Dim i As Integer = 1
             Dim vals As String
-            Query = "SELECT [" & ComprobanteTableName & "].Id, [" & ComprobanteTableName & "].cu_UUID" &
+            Query = String.Empty
+            Dim Plantilla As String = "SELECT [" & ComprobanteTableName & "].Id, [" & ComprobanteTableName & "].cu_UUID" &
                        " FROM [" & ComprobanteTableName & "]" &
                        " WHERE [" & ComprobanteTableName & "].cu_UUID =(Select TOP 1 " & ComprobantePagosTableName & ".cu_ComprobanteUUID from " & ComprobantePagosTableName & " WHERE " & ComprobantePagosTableName & ".cu_DoctoRelacionadoUUID='{0}')"
             Dim TotalClientes As Integer = dtCLientes.Rows.Count
             For Each rw As DataRow In dtCLientes.Rows
                 Dim vClienteId As Integer = rw.Item("Id")
                 Dim vClienteRFC As String = rw.Item("cu_ClienteRFC").ToString.Trim
-                Query = Query & String.Format(Query, vClienteRFC, ClientRFC, IIf(i = 1, vbCrLf, String.Empty))
+                Query = Query & String.Format(Plantilla, vClienteRFC, ClientRFC, IIf(i = 1, vbCrLf, String.Empty))
                 Query = Query & IIf(TotalClientes > i, String.Format(" Union {0}", vals), String.Empty)
                 i = i + 1
             Next rw
@@ -99,19 +100,20 @@ Partial Public Class CLS_ComprobanteDAO
             End If
             ClientRFC = Replace(ClientRFC, "'", "''")
             UUID = Replace(UUID, "'", "''")
-            Query = String.Format("Select [{0}].Id from [{0}] Where {1} ", ComprobanteTableName, String.Format(" cu_ClienteRFC='{0}'", ClientRFC))
+            Query = String.Format("Select [{0}].Id, [{0}].cu_ClienteRFC from [{0}] Where {1} ", ComprobanteTableName, String.Format(" cu_ClienteRFC='{0}'", ClientRFC))
 
             Dim dtClientes As DataTable = ExecuteDatatable(Query, Nothing, Nothing)
             Dim vals As String
             Dim i As Integer = 1
-            Query = "SELECT [" & ComprobanteTableName & "].Id, [" & ComprobanteTableName & "].cu_UUID" &
+            Query = String.Empty
+            Dim Plantilla As String = "SELECT [" & ComprobanteTableName & "].Id, [" & ComprobanteTableName & "].cu_UUID" &
                        " FROM [" & ComprobanteTableName & "]" &
                        " WHERE [" & ComprobanteTableName & "].cu_UUID ='{0}'"
             Dim TotalClientes As Integer = dtClientes.Rows.Count
 
             For Each rw As DataRow In dtClientes.Rows
                 Dim vClienteRFC As String = rw.Item("cu_ClienteRFC").ToString.Trim
-                Query = Query & String.Format(Query, vClienteRFC, UUID, IIf(i = 1, vbCrLf, String.Empty))
+                Query = Query & String.Format(Plantilla, UUID, vClienteRFC, IIf(i = 1, vbCrLf, String.Empty))
                 Query = Query & IIf(TotalClientes > i, String.Format(" Union {0}", vals), String.Empty)
                 i = i + 1
             Next rw
@@ -149,7 +151,8 @@ Partial Public Class CLS_ComprobanteDAO
             ComprobantesDataSet.Relations.Add(New DataRelation("DetallePagos", Dto.Columns("cu_DoctoRelacionadoId"), Header.Columns("cu_DoctoRelacionadoId"), False))
 
             Return ComprobantesDataSet
-        Catch
+        Catch ex As Exception
+            Throw ex
         Finally
             sqlConnection.Close()
         End Try
@@ -177,7 +180,7 @@ Partial Public Class CLS_ComprobanteDAO
                 Return 1
             End If
         Catch ex As Exception
-            Return 0
+            Throw ex
         End Try
     End Function
     Public Function GetComprobantesTableEx1(ByVal Book_Name As String, ByVal Anio As Integer, ByVal Mes As Integer) As DataTable
