@@ -8,8 +8,7 @@ Partial Public Class CLS_ComprobanteDAO
 
     ''' <summary>
     ''' Writes referencia into transact for every header row whose uuid is in the comma-separated
-    ''' list. Any exception is caught, and the function then returns 0, the same value as when no
-    ''' row matched.
+    ''' list. Any exception is passed on to the caller.
     ''' </summary>
     Public Function UpdateReferencia(ListaUUIDs As String, referencia As String) As Integer
         Try
@@ -24,6 +23,7 @@ Partial Public Class CLS_ComprobanteDAO
             affectedR = SqlHelper.ExecuteNonQuery(query, ConnectionString)
             Return affectedR
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -373,7 +373,7 @@ Partial Public Class CLS_ComprobanteDAO
         str.AppendLine($"ON ch.idcomplementodocumento = cd.id and cd.tabla ='DBO.{HeaderTableName}' collate database_default")
         str.AppendLine("inner join ( select k.id, K.serie collate database_default as serie , K.folio  collate database_default as folio , K.uuid  collate database_default as uuid from " & HeaderTableName & " k with(nolock)) HV")
         str.AppendLine("on cd.idregistro = HV.id")
-        str.AppendLine("where CH.idestadoproceso IN (1,2)")
+        str.AppendLine("and CH.idestadoproceso IN (1,2)")
         str.AppendLine($") on ch.serie collate database_default = hc.serie and ch.folio collate database_default = hc.folio and ch.serie is not null")
         str.AppendLine(String.Format("WHERE ((Fecha_Timbrado BETWEEN {0} AND {1} ) )", "@FECHA_INI", "@FECHA_FIN"))
         str.AppendLine($"and hc.Uuid not in (SELECT DD.UUID FROM {DetailTable} DD WITH(nolock)")
@@ -470,7 +470,7 @@ Partial Public Class CLS_ComprobanteDAO
                     End If
                 Next
                 procesadas += 1
-                If procesadas = dt.Rows.Count - 1 Then Exit For
+                If procesadas >= dt.Rows.Count Then Exit For
             Next
 
             For Each filpagos As DataRow In dtPagos.Rows
