@@ -49,7 +49,7 @@ WHERE {2} = '{3}'",
         Dim dtRes As DataTable
         Dim Header As CLS_ComprobanteInfo = Nothing
         Try
-            If Num_Doc > 0 Then
+            If Not String.IsNullOrEmpty(Num_Doc) Then
                 Dim Ye As String = Format(FechaAlta.Year, "0000")
                 Dim Me1 As String
                 Dim Me2 As Integer
@@ -176,7 +176,7 @@ WHERE {2} = '{3}'",
                 Return 1
             End If
         Catch ex As Exception
-            Return 0
+            Throw New Exception(ex.Message)
         End Try
     End Function
 
