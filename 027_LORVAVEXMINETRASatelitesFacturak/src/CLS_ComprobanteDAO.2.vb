@@ -114,7 +114,7 @@ Partial Public Class CLS_ComprobanteDAO
             End With
             ' The insert runs against the named register and returns the new record's number.
             ' That number becomes the object's Id.
-            Dim result As Integer = Functions.InsertinBook(Book_Name, listFieldsValues, Nothing, ConnectionString)
+            Dim result As Integer = Functions.InsertinBook(Book_Name, listFieldsValues, Nothing, Transaction, ConnectionString)
             ComprobanteInfo.Id = result
             ' Records which register now holds this invoice, using the id resolved before the
             ' insert.

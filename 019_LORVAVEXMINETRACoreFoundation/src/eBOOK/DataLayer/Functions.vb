@@ -211,23 +211,27 @@ Namespace eBOOK.DataLayer
         End Function
 
         ''' <summary>Stores a new document as InsertinBook does, inside the caller's transaction.</summary>
-        Public Function InsertinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), ByVal Details As List(Of List(Of CLS_FieldValues)), ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction) As Integer
+        Public Function InsertinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), ByVal Details As List(Of List(Of CLS_FieldValues)), ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction, Optional ByVal ConnectionString As String = Nothing) As Integer
             Joined = Transaction
             Try
-                Return InsertinBook(BookName, Values, Details, CStr(Nothing))
+                Return InsertinBook(BookName, Values, Details, ConnectionString)
             Finally
                 Joined = Nothing
             End Try
         End Function
 
         ''' <summary>Changes a document as UpdateinBook does, inside the caller's transaction.</summary>
-        Public Function UpdateinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), ByVal Details As List(Of List(Of CLS_FieldValues)), ByVal DocumentId As Long, ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction) As Integer
+        Public Function UpdateinBook(ByVal BookName As String, ByVal Values As List(Of CLS_FieldValues), ByVal Details As List(Of List(Of CLS_FieldValues)), ByVal DocumentId As Long, ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction, Optional ByVal ConnectionString As String = Nothing) As Integer
             Joined = Transaction
             Try
-                Return UpdateinBook(BookName, Values, Details, DocumentId, CStr(Nothing))
+                Return UpdateinBook(BookName, Values, Details, DocumentId, ConnectionString)
             Finally
                 Joined = Nothing
             End Try
+        End Function
+
+        Public Function UpdateinBook(ByVal BookId As Integer, ByVal Values As List(Of CLS_FieldValues), ByVal Details As List(Of List(Of CLS_FieldValues)), ByVal DocumentId As Long, ByVal Transaction As LORVAVEX.EVRERA.DataAccess.CLS_SqlCommandWithTransaction, Optional ByVal ConnectionString As String = Nothing) As Integer
+            Return UpdateinBook(New CLS_Conf_Bloq(Connection(ConnectionString)).GetBook(BookId).Name, Values, Details, DocumentId, Transaction, ConnectionString)
         End Function
 
     End Module
