@@ -120,9 +120,9 @@ Partial Public Class CLS_ComprobanteDAO
             _result = UpdateinBook(ComprobanteInfo.ComprobanteBookId, _ListaCampos, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
 
         Catch ex As Exception
-
+            Throw
         End Try
-        ' If UpdateinBook throws, _result is never set and 0 is returned.
+        ' If UpdateinBook throws, the exception is passed on to the caller.
         Return _result
     End Function
 
@@ -140,9 +140,9 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _result = SqlHelper.ExecuteNonQuery(str, Me.ConnectionString)
             Return _result
         Catch ex As Exception
-
+            Throw
         End Try
-        ' Reached only when the update throws; Nothing becomes 0 for an Integer result.
+        ' Not reached: the update either returns its result or throws.
         Return Nothing
     End Function
 
@@ -257,6 +257,8 @@ Partial Public Class CLS_ComprobanteDAO
                 _builder.Append("|")
 
             End With
+
+            Return _builder.ToString()
 
         Catch ex As Exception
             Throw
