@@ -21,7 +21,7 @@ Partial Public Class CLS_ComprobanteDAO
                                 If Not String.IsNullOrEmpty(Sql.ToString.Trim) Then
                                     Sql.AppendLine(MsgUnionAll)
                                 End If
-                                Sql.AppendLine(String.Format(MsgSelectComprobante, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_N_Control, NoControl, MsgAnd_Serie, SerieName.Trim()))
+                                Sql.AppendLine(String.Format(MsgSelectComprobante, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_N_Control, sqlEscape(NoControl), MsgAnd_Serie, sqlEscape(SerieName.Trim())))
                             End If
                         Next
                     End If
@@ -56,7 +56,7 @@ Partial Public Class CLS_ComprobanteDAO
                             If Not String.IsNullOrEmpty(Sql.ToString.Trim) Then
                                 Sql.AppendLine(MsgUnionAll)
                             End If
-                            Sql.AppendLine(String.Format(MsgSelectComprobanteSerieFolio, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgAnd_Serie, SerieName, MsgAnd_FolioNumber, FolioNumber))
+                            Sql.AppendLine(String.Format(MsgSelectComprobanteSerieFolio, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgAnd_Serie, sqlEscape(SerieName), MsgAnd_FolioNumber, sqlEscape(FolioNumber)))
                         End If
                     Next
                 End If
@@ -96,7 +96,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim Book_Id As Integer = New CLS_Conf_Bloq With {.ConnectionString = Me.ConnectionString}.GetBookId(Book_Name)
             Dim DBHeaderTable As String = New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}.GetHeaderTableName(Book_Name)
 
-            Dim D_DBComprobante As DataTable = SqlHelper.ExecuteDatatable(String.Format(MsgGetComprobante_By_Folio, DBHeaderTable, ComprobanteInfo.FolioSeries, ComprobanteInfo.FolioNumber.ToString()), Me.ConnectionString)
+            Dim D_DBComprobante As DataTable = SqlHelper.ExecuteDatatable(String.Format(MsgGetComprobante_By_Folio, DBHeaderTable, sqlEscape(ComprobanteInfo.FolioSeries), sqlEscape(ComprobanteInfo.FolioNumber.ToString())), Me.ConnectionString)
             If D_DBComprobante IsNot Nothing AndAlso D_DBComprobante.Rows.Count > 0 Then
                 Dim R_DBComprobante As DataRow = D_DBComprobante.Rows(0)
                 GetComprobanteBySerieFolio = Me.GetComprobante(R_DBComprobante)
@@ -117,7 +117,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim Book_Id As Integer = New CLS_Conf_Bloq With {.ConnectionString = Me.ConnectionString}.GetBookId(Book_Name)
             Dim DBHeaderTable As String = New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}.GetHeaderTableName(Book_Name)
 
-            Dim D_DBComprobante As DataTable = SqlHelper.ExecuteDatatable(String.Format(MsgGetComprobante_By_UUID, DBHeaderTable, ComprobanteInfo.UUID), Me.ConnectionString)
+            Dim D_DBComprobante As DataTable = SqlHelper.ExecuteDatatable(String.Format(MsgGetComprobante_By_UUID, DBHeaderTable, sqlEscape(ComprobanteInfo.UUID)), Me.ConnectionString)
             If D_DBComprobante IsNot Nothing Then
                 If D_DBComprobante.Rows.Count > 0 Then
                     Dim R_DBComprobante As DataRow = D_DBComprobante.Rows(0)
@@ -143,7 +143,7 @@ Partial Public Class CLS_ComprobanteDAO
                                 If Not String.IsNullOrEmpty(Sql.ToString.Trim) Then
                                     Sql.AppendLine(MsgUnionAll)
                                 End If
-                                Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_UUID, UUID))
+                                Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_UUID, sqlEscape(UUID)))
                             End If
                         Next
                     End If
@@ -178,7 +178,7 @@ Partial Public Class CLS_ComprobanteDAO
                                 If Not String.IsNullOrEmpty(Sql.ToString.Trim) Then
                                     Sql.AppendLine(MsgUnionAll)
                                 End If
-                                Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MgsWhere_OP_ID, OpID))
+                                Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MgsWhere_OP_ID, sqlEscape(OpID)))
                             End If
                         Next
                     End If
@@ -204,7 +204,7 @@ Partial Public Class CLS_ComprobanteDAO
         Dim ComprobanteInfo As CLS_ComprobanteInfo = Nothing
         Try
             If Not String.IsNullOrEmpty(UUID) Then
-                Dim DBBooks As DataTable = SqlHelper.ExecuteDatatable(MsgGetAllBooks, Me.ConnectionString)
+                Dim DBBooks As DataTable = Transaction.ExecuteDatable(MsgGetAllBooks)
                 Dim Sql As StringBuilder = New StringBuilder()
                 If DBBooks IsNot Nothing Then
                     If DBBooks.Rows.Count > 0 Then
@@ -213,13 +213,13 @@ Partial Public Class CLS_ComprobanteDAO
                                 If Not String.IsNullOrEmpty(Sql.ToString.Trim) Then
                                     Sql.AppendLine(MsgUnionAll)
                                 End If
-                                Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_UUID, UUID))
+                                Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_UUID, sqlEscape(UUID)))
                             End If
                         Next
                     End If
                 End If
                 If Not String.IsNullOrEmpty(Sql.ToString.Trim()) Then
-                    Dim DBComprobantes As DataTable = SqlHelper.ExecuteDatatable(Sql.ToString, Me.ConnectionString, 600)
+                    Dim DBComprobantes As DataTable = Transaction.ExecuteDatable(Sql.ToString)
                     If DBComprobantes IsNot Nothing AndAlso DBComprobantes.Rows.Count > 0 Then
                         ComprobanteInfo = Me.GetComprobante(DBComprobantes.Rows(0))
                     End If
@@ -242,7 +242,7 @@ Partial Public Class CLS_ComprobanteDAO
                 Dim DBHeaderTable As String = New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}.GetHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(DBHeaderTable) Then
                     Dim Sql As New StringBuilder
-                    Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), DBHeaderTable, MsgWhere_UUID, UUID))
+                    Sql.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), DBHeaderTable, MsgWhere_UUID, sqlEscape(UUID)))
                     Dim DBComprobantes As DataTable = SqlHelper.ExecuteDatatable(Sql.ToString, Me.ConnectionString)
                     If DBComprobantes IsNot Nothing AndAlso DBComprobantes.Rows.Count > 0 Then
                         ComprobanteInfo = Me.GetComprobante(DBComprobantes.Rows(0))
@@ -271,7 +271,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim Book_Name As String = String.Format(CLS_Conf_Bloq.BookName_Facturacion, CLS_Conf_Bloq.BookName_Regular, Year, Month)
             Dim Book_Id As Integer = MOD_Funciones.GetBookIdConcentrador(Book_Name, RemoteConnStr)
             Dim DBHeaderTable As String = MOD_Funciones.GetHeaderTableNameConcentrador(Book_Id, RemoteConnStr)
-            Dim DBComprobante As DataTable = SqlHelper.ExecuteDatatable(String.Format(MsgGetComprobante_By_Folio_Concentrador, DBHeaderTable, ComprobanteInfo.FolioSeries, ComprobanteInfo.FolioNumber.ToString(), ComprobanteInfo.codeProject), RemoteConnStr)
+            Dim DBComprobante As DataTable = SqlHelper.ExecuteDatatable(String.Format(MsgGetComprobante_By_Folio_Concentrador, DBHeaderTable, sqlEscape(ComprobanteInfo.FolioSeries), sqlEscape(ComprobanteInfo.FolioNumber.ToString()), ComprobanteInfo.codeProject), RemoteConnStr)
             If DBComprobante IsNot Nothing Then
                 If DBComprobante.Rows.Count > 0 Then
                     Dim R_DBComprobante As DataRow = DBComprobante.Rows(0)
@@ -294,7 +294,7 @@ Partial Public Class CLS_ComprobanteDAO
             End If
             Dim Book_Id As Integer = New CLS_Conf_Bloq With {.ConnectionString = Me.ConnectionString}.GetBookId(Book_Name)
             Dim DBHeaderTable As String = New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}.GetHeaderTableName(Book_Name)
-            Dim Sql As String = String.Format(MsgGetComprobanteBySerieFolio, DBHeaderTable, ComprobanteInfo.FolioSeries, ComprobanteInfo.FolioNumber.ToString(), ComprobanteInfo.EmisorRFC)
+            Dim Sql As String = String.Format(MsgGetComprobanteBySerieFolio, DBHeaderTable, sqlEscape(ComprobanteInfo.FolioSeries), sqlEscape(ComprobanteInfo.FolioNumber.ToString()), ComprobanteInfo.EmisorRFC)
             DBComprobante = Me.ExecuteDatatable(Sql, Nothing, Nothing)
             If DBComprobante IsNot Nothing AndAlso DBComprobante.Rows.Count > 0 Then
                 Dim R_DBComprobante As DataRow = DBComprobante.Rows(0)
@@ -326,7 +326,7 @@ Partial Public Class CLS_ComprobanteDAO
                             If Not String.IsNullOrEmpty(Text.ToString.Trim) Then
                                 Text.AppendLine(MsgUnionAll)
                             End If
-                            Text.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_UUID, UUID))
+                            Text.AppendLine(String.Format(MsgGetComprobante_By_UUID_Books, Me.GetComprobanteFieldList(False), book(CLS_Conf_Bloq.BookName_FieldName).ToString().Trim(), MsgWhere_UUID, sqlEscape(UUID)))
                         End If
                     Next
                 End If
@@ -353,7 +353,7 @@ Partial Public Class CLS_ComprobanteDAO
         Try
             Dim Book_Id As Integer = New CLS_Conf_Bloq With {.ConnectionString = Me.ConnectionString}.GetBookId(Book_Name)
             Dim DBHeaderTable As String = New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}.GetHeaderTableName(Book_Name)
-            Dim Sql As String = String.Format(MsgGetComprobanteByIdFiscal, DBHeaderTable, ComprobanteInfo.UUID, ComprobanteInfo.EmisorRFC)
+            Dim Sql As String = String.Format(MsgGetComprobanteByIdFiscal, DBHeaderTable, sqlEscape(ComprobanteInfo.UUID), ComprobanteInfo.EmisorRFC)
             DBComprobante = Me.ExecuteDatatable(Sql, Nothing, Nothing)
             If DBComprobante IsNot Nothing Then
                 If DBComprobante.Rows.Count > 0 Then
