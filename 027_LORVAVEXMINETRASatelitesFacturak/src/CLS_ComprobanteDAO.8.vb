@@ -53,7 +53,7 @@ Partial Public Class CLS_ComprobanteDAO
             If (ComprobanteInfo IsNot Nothing) Then
                 Dim cmp_def As New CLS_ComprobanteInfo
 
-                Dim cmd As New StringBuilder("select * from VW_Comprobante a where 1=1 ")
+                Dim cmd As New StringBuilder("select a.idcomprobante from VW_Comprobante a where 1=1 ")
 
                 With ComprobanteInfo
                     If (String.Compare(.Email, cmp_def.Email, True) <> 0) Then
@@ -315,7 +315,7 @@ Partial Public Class CLS_ComprobanteDAO
                         cmd &= String.Format(COMPROBANTE_DETALLE_BASE, cmt)
                     End If
                 End If
-                cmd &= IIf(cf0 > cf1, " union " & lfactura & " ", String.Empty)
+                cmd &= IIf(cf0 > cf1, " union ", String.Empty)
                 cf1 += 1
             Next
             Return ExecuteDatatable(cmd, Nothing, Nothing)
@@ -432,6 +432,7 @@ Partial Public Class CLS_ComprobanteDAO
                 dt = ExecuteDatatable(cmd, Nothing, Nothing)
 
             Catch
+                Throw
             End Try
 
             Return dt
@@ -463,6 +464,7 @@ Partial Public Class CLS_ComprobanteDAO
             End If
         End If
 
+        Return dt IsNot Nothing AndAlso dt.Rows.Count > 0
     End Function
 
 End Class
