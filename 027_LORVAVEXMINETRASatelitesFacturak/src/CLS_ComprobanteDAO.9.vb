@@ -41,28 +41,31 @@ Partial Public Class CLS_ComprobanteDAO
             Dim head As String = mae.GetHeaderTableName(BaseDocumentType.Ingreso)
             Dim theads As String = String.Empty
             Dim checkQuery As String = String.Empty
+            Dim theadsFrom As String = String.Empty
 
             For Each r As DataRow In LstTb.Rows
                 Where = mae.GetHeaderTableName(CInt(r("STMP_ID")))
                 If String.IsNullOrEmpty(theads) Then
                     theads = String.Format("{0}.year", Where)
-                    checkQuery = String.Format("SELECT COUNT(*) AS id1 FROM {0}", Where)
+                    theadsFrom = Where
+                    checkQuery = String.Format("SELECT (SELECT COUNT(*) FROM {0})", Where)
                 Else
-                    checkQuery = String.Format("SELECT COUNT(*) AS id1 FROM {1}", theads, Where)
+                    checkQuery = String.Format("{0} + (SELECT COUNT(*) FROM {1})", checkQuery, Where)
                     theads = String.Format("{0} + {1}.year", theads, Where)
+                    theadsFrom = String.Format("{0}, {1}", theadsFrom, Where)
                 End If
             Next
             If Not String.IsNullOrEmpty(checkQuery) Then
-                Dim checkTable As DataTable = SqlHelper.ExecuteDatatable(checkQuery, ConnectionString)
-                If checkTable Is Nothing OrElse checkTable.Rows.Count <= 0 Then
+                Dim checkTable As DataTable = SqlHelper.ExecuteDatatable(checkQuery & " AS id1", ConnectionString)
+                If checkTable Is Nothing OrElse checkTable.Rows.Count <= 0 OrElse CInt(checkTable.Rows(0)("id1")) <= 0 Then
                     Return Nothing
                 End If
             End If
-            query = "SELECT T.t, T.ssc, count(*) AS id1, T.accounter_id FROM (SELECT 'TOTAL' AS t, " & theads & " AS ssc, '' AS accounter_id WHERE (month = " & Mes & " AND year = " & Anio & ") OR (month = " & Mes & " AND year = " & Anio & ") "
+            query = "SELECT T.t, T.ssc, count(*) AS id1, T.accounter_id FROM (SELECT 'TOTAL' AS t, " & theads & " AS ssc, '' AS accounter_id FROM " & theadsFrom & " WHERE (month = " & Mes & " AND year = " & Anio & ") OR (month = " & Mes & " AND year = " & Anio & ") "
             Dim tipo As String = "INGRESO"
             For Each r As DataRow In LstTb.Rows
                 Where = mae.GetHeaderTableName(CInt(r("STMP_ID")))
-                If String.Compare(Where, head, True) <> 0 Then
+                If Not String.IsNullOrEmpty(Where) Then
                     If Where = head Then
                         query &= String.Format("UNION ALL SELECT '{1}' AS t, c.serie AS ssc, c.accounter_id FROM {0} c WHERE 1 = 1 {2} ", Where, tipo, ClauseCancelados)
                     Else
@@ -152,16 +155,19 @@ Partial Public Class CLS_ComprobanteDAO
             Dim totalTables As Integer = LstTb.Rows.Count
             Dim tableIndex As Integer = 1
             Dim theads As String = String.Empty
+            Dim theadsFrom As String = String.Empty
             For Each r As DataRow In LstTb.Rows
                 Where = maestro.GetHeaderTableName(CInt(r("STMP_ID")))
                 If String.IsNullOrEmpty(theads) Then
                     theads = String.Format("{0}.year", Where)
+                    theadsFrom = Where
                 Else
                     theads = String.Format("{0} + {1}.year", theads, Where)
+                    theadsFrom = String.Format("{0}, {1}", theadsFrom, Where)
                 End If
 
             Next
-            query = "SELECT T.t, T.ssc, count(*) AS id1, T.accounter_id FROM (SELECT " & FieldOperation & ", " & theads & " AS ssc, '' AS accounter_id FROM CFD_COMPROBANTE WHERE (month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") OR ( month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") "
+            query = "SELECT T.t, T.ssc, count(*) AS id1, T.accounter_id FROM (SELECT " & FieldOperation & " AS t, " & theads & " AS ssc, '' AS accounter_id FROM " & theadsFrom & " WHERE (month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") OR ( month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") "
             Dim tipo As String = "EMITIDO"
             For Each r As DataRow In LstTb.Rows
                 Where = maestro.GetHeaderTableName(CInt(r("STMP_ID")))
@@ -222,20 +228,23 @@ Partial Public Class CLS_ComprobanteDAO
             Dim head As String = mae.GetHeaderTableName(BaseDocumentType.Ingreso)
 
             Dim theads As String = String.Empty
+            Dim theadsFrom As String = String.Empty
             For Each r As DataRow In LstTb.Rows
                 Where = mae.GetHeaderTableName(CInt(r("STMP_ID")))
                 If String.IsNullOrEmpty(theads) Then
                     theads = String.Format("{0}.year", Where)
+                    theadsFrom = Where
                 Else
                     theads = String.Format("{0} + {1}.year", theads, Where)
+                    theadsFrom = String.Format("{0}, {1}", theadsFrom, Where)
                 End If
             Next
 
-            query = "SELECT T.t, T.ssc, count(*) AS id1, T.accounter_id FROM (SELECT DISTINCT " & FieldOperation & " AS t, " & CamposSimples & ", " & theads & " AS ssc, '' AS accounter_id WHERE (month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") OR (month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") "
+            query = "SELECT T.t, T.ssc, count(*) AS id1, T.accounter_id FROM (SELECT DISTINCT " & FieldOperation & " AS t, " & theads & " AS ssc, '' AS accounter_id FROM " & theadsFrom & " WHERE (month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") OR (month = " & Mes & " AND year = " & Anio & ClauseSucursal & ") "
             Dim tipo As String = "INGRESO"
             For Each r As DataRow In LstTb.Rows
                 Where = mae.GetHeaderTableName(CInt(r("STMP_ID")))
-                If String.Compare(Where, head, True) <> 0 Then
+                If Not String.IsNullOrEmpty(Where) Then
                     If Where = head Then
                         query &= String.Format("UNION ALL SELECT '{1}' AS t, c.serie AS ssc, c.accounter_id FROM {0} c WHERE c.serie IS NOT NULL {2} ", Where, tipo, ClauseCancelados)
                     Else
@@ -289,14 +298,15 @@ Partial Public Class CLS_ComprobanteDAO
 
             Dim tableIndex As Integer = 1
             Dim tables As String = String.Empty
+            Dim sucursalCol As String = If(validateSucursal, ", " & SucursalField, String.Empty)
 
             For Each r As DataRow In LstTb.Rows
                 Dim inventoryId As Integer = CInt(r("STMP_ID"))
                 Where = maestro.GetHeaderTableName(inventoryId)
                 If tables = String.Empty Then
-                    tables = String.Format("SELECT year, month FROM {0}", Where)
+                    tables = String.Format("SELECT year, month{1} FROM {0}", Where, sucursalCol)
                 Else
-                    tables = String.Format("{0} UNION ALL SELECT year, month FROM {1}", tables, Where)
+                    tables = String.Format("{0} UNION ALL SELECT year, month{2} FROM {1}", tables, Where, sucursalCol)
                 End If
             Next
             query = "SELECT T.t, T.ssc, count(*) AS id1, T.accounter_id FROM ("
@@ -304,7 +314,7 @@ Partial Public Class CLS_ComprobanteDAO
             query &= "'' AS ssc, "
             query &= "'' AS accounter_id "
             query &= "FROM ("
-            query &= "SELECT Y.year, Y.month "
+            query &= "SELECT Y.year, Y.month" & If(validateSucursal, ", Y." & SucursalField, String.Empty) & " "
             query &= "FROM "
             query &= "("
             query &= tables
@@ -353,7 +363,7 @@ Partial Public Class CLS_ComprobanteDAO
             Try
                 tableful = ExecuteDatatable(query, Nothing, Nothing)
             Catch
-                tableful = GetComprobantesEmitidosTable(Anio, Mes)
+                Throw
             End Try
             Return tableful
         Catch ex As Exception
