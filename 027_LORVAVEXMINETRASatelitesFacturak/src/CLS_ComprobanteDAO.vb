@@ -148,7 +148,7 @@ Partial Public Class CLS_ComprobanteDAO
                 Field_Values.Add(New CLS_FieldValues("IDCLIENTE", .IDCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
             End With
             Dim data As Integer
-            data = Functions.InsertinBook(Book_Name, Field_Values, , ConnectionString)
+            data = Functions.InsertinBook(Book_Name, Field_Values, Nothing, Transaction, ConnectionString)
             ComprobanteInfo.Id = data
             ComprobanteInfo.ComprobanteBookId = BookId
             Return data
