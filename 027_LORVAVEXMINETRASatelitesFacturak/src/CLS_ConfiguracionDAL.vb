@@ -136,8 +136,7 @@ Public Class CLS_ConfiguracionDAL
 
     ''' <summary>
     ''' Loads the row whose "Nombre Empresa" equals the key. On no match it returns a new, unfilled
-    ''' instance rather than Nothing. This loader does not read Attemps, so that property keeps
-    ''' whatever a new instance holds.
+    ''' instance rather than Nothing. A null Attemps reads as 1, as in the other loader.
     ''' </summary>
     Public Function GetConfiguracionInterfaseByClave(ClaveConfiguracion As String) As CLS_ConfiguracionInfo
         Dim sqlToSelect As String = String.Empty
@@ -205,7 +204,8 @@ Public Class CLS_ConfiguracionDAL
                 tempConfig.Encoding = CType(IIf(Not IsDBNull(drConfig("Encoding")), drConfig("Encoding"), 0), CLS_ConfiguracionInfo.eEncodingType)
                 tempConfig.AutomaticSendToMailPagos = CBool(IIf(drConfig("AutomaticSendToMailPagosCD").ToString().Trim().ToUpper() = "VERDADERO", True, False))
                 tempConfig.AutomaticSendToPrinterPagos = CBool(IIf(drConfig("AutomaticSendToPrinterPagosCD").ToString().Trim().ToUpper() = "VERDADERO", True, False))
-                tempConfig.SavePrepago = drConfig("SavePrepago") = True
+                tempConfig.SavePrepago = If(Not IsDBNull(drConfig("SavePrepago")), drConfig("SavePrepago") = True, 0)
+                tempConfig.Attemps = CInt(IIf(Not IsDBNull(drConfig("Attemps")), drConfig("Attemps"), 1))
             Else
                 tempConfig = Nothing
 
@@ -253,6 +253,7 @@ Public Class CLS_ConfiguracionDAL
                 fieldValues.Add(New CLS_FieldValues("ExportDirectorio", config.OutputDirectory, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 fieldValues.Add(New CLS_FieldValues("CFDPrinterName", config.PrinterNameFacturas, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 fieldValues.Add(New CLS_FieldValues("CFDNotasPrinterName", config.PrinterNameNotas, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                fieldValues.Add(New CLS_FieldValues("CFDPrinterNameAux", config.PrinterNameFacturasAux, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 fieldValues.Add(New CLS_FieldValues("ImportTempDirectorio", config.TempDirectory, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 ' These flags are saved as 1/0 integers, not as text. The loaders read them with a
                 ' Boolean cast, not with the "VERDADERO" rule.
@@ -326,6 +327,7 @@ Public Class CLS_ConfiguracionDAL
                 fieldValues.Add(New CLS_FieldValues("ExportDirectorio", config.OutputDirectory, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 fieldValues.Add(New CLS_FieldValues("CFDPrinterName", config.PrinterNameFacturas, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 fieldValues.Add(New CLS_FieldValues("CFDNotasPrinterName", config.PrinterNameNotas, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                fieldValues.Add(New CLS_FieldValues("CFDPrinterNameAux", config.PrinterNameFacturasAux, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
                 fieldValues.Add(New CLS_FieldValues("ImportTempDirectorio", config.TempDirectory, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
 
