@@ -77,7 +77,7 @@ Public Class CLS_Configurar_Formulario_BAL
     ''' </summary>
     Public Function ValidarTipoBusquedaDefaultRecibidos() As Integer
         Dim tipo_de_busqueda = 0
-        Dim tipos_comprobantes_Formulario As New CLS_Configurar_Formulario_BAL
+        Dim tipos_comprobantes_Formulario As CLS_Configurar_Formulario_BAL = Me
         ' Arguments go in the order Formulario then Tipo. Only the first returned row is read, so
         ' any further matching rows are ignored.
         Dim dt As DataTable = tipos_comprobantes_Formulario.GetComponente("RADIO_BTN_BUSQUEDA_DEFAULT", "RECIBIDOS")
