@@ -168,7 +168,7 @@ Public Class CLS_Configurar_Formulario_DAL
     End Function
 
     ''' <summary>
-    ''' Returns String.Empty when no row with this componente has Estatus 1, and throws when the
+    ''' Returns String.Empty when no search-method row for this formulario has Estatus 1, and throws when the
     ''' book has no table.
     ''' </summary>
     Public Function MetodoBusquedaActual(Formulario As String) As String
@@ -179,7 +179,7 @@ Public Class CLS_Configurar_Formulario_DAL
             If String.IsNullOrEmpty(TableName) Then
                 Throw New Exception(String.Format("No existe la tabla principal para {0}", m_BookNamePrefix))
             Else
-                Dim Dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * from {0} where componente = '{1}' and Estatus='1'", TableName, EscapeSqlValue(Formulario)), ConnectionString)
+                Dim Dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * from {0} where formulario = '{1}' and Tipo = 'ActualMEtodoBusqueda' and Estatus='1'", TableName, EscapeSqlValue(Formulario)), ConnectionString)
                 If (Dt IsNot Nothing) And (Dt.Rows.Count > 0) Then
                     ' Returns the Componente value of the first active match, so for the default
                     ' record this is the text "0".
@@ -203,7 +203,7 @@ Public Class CLS_Configurar_Formulario_DAL
         Try
             Dim TableName As String = New CLS_MAESTRA().GetHeaderTableName(m_BookNamePrefix)
             Result = New CLS_Configurar_Formulario_Info
-            Dim Dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * from {0} where componente = '{1}' and Estatus='1'", TableName, EscapeSqlValue(Formulario)), ConnectionString)
+            Dim Dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * from {0} where formulario = '{1}' and Tipo = 'ActualMEtodoBusqueda' and Estatus='1'", TableName, EscapeSqlValue(Formulario)), ConnectionString)
             If (Dt IsNot Nothing) And (Dt.Rows.Count > 0) Then
                 Result = GetentityObject(Dt.Rows(0))
             End If
