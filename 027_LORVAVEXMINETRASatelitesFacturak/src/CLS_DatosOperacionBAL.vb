@@ -58,7 +58,7 @@ Public Class CLS_DatosOperacionBAL
             _Template_Fields.Description = "NombreEmisor"
             _Template_Fields.Documentation = "Nombre del Emisor"
             _Template_Fields.FieldName = "NombreEmisor"
-            _Template_Fields.FieldType = "NUMBER"
+            _Template_Fields.FieldType = "CHAR"
             _Template_Fields.Hide = False
             _Template_Fields.Length = 100
             _Template_Fields.isMandatory = True
