@@ -161,7 +161,7 @@ Public Class CLS_DescInmueblesBAL
             _Template_Fields.Letter = String.Empty
             _Template_Fields.Read_Only = False
             _Template_Fields.SectionType = "E"c
-            _Template_Fields.TabIndex = 8
+            _Template_Fields.TabIndex = 7
             _Template_Fields.Width = 112
             _Template_Fields.Documentation = "Campo que determina la manzana del predio."
             _result.Add(_Template_Fields)
