@@ -162,6 +162,7 @@ Public Class CLS_EstatusCobranzaDAL
                     Insert([item])
                 Next
             End If
+            Return True
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
