@@ -17,7 +17,7 @@ Public Class CLS_FacturasFijasDAL
 
             Dim query As New StringBuilder()
             query.AppendFormat("SELECT * FROM {0} A ", EncabezadoFFT, ClientesT, ProductosT)
-            query.AppendFormat("INNER JOIN {1} B ON B.ID = A.{1} ", ClientesT, EncabezadoFFT)
+            query.AppendFormat("INNER JOIN {0} B ON B.ID = A.Cliente ", ClientesT, EncabezadoFFT)
             query.AppendFormat("LEFT JOIN {0} C ON C.Id = A.Serie_Factura ", ProductosT, ClientesT)
             query.AppendFormat("LEFT JOIN {0} D ON D.Id = A.Moneda ", ProductosT, EncabezadoFFT)
             query.AppendFormat("LEFT JOIN {1} E ON E.Id = A.Uso_CFDI ", "", EncabezadoFFT)
@@ -72,10 +72,11 @@ Public Class CLS_FacturasFijasDAL
             query.AppendLine("A")
             query.AppendFormat("WHERE A.pID = {0}", IDFacturaFija)
             query.AppendLine("")
+            query.AppendLine("SET @POS_PEDIDO = SCOPE_IDENTITY()")
             query.AppendLine("--REGISTRA EL DETALLE AL PEDIDO---")
             query.AppendFormat("INSERT INTO {0} ", PedidosDetail)
             query.AppendLine("(IdMaster, NumDoc_Pedido, Codigo_Producto, Cantidad, Cant_Original, Precio, Importe, Unidad, Descripcion, Descuento, pFecha, pEstacion, pHora, pID, pIDMaster, pUsuario) ")
-            query.AppendLine("SELECT B.Num_Par, @NumDoc_Detail, B.Clave, B.pCantidad, B.pCantidad, B.PrecioUnitario, B.PrecioUnitario, '', B.Descripcion, B.Descuento, ")
+            query.AppendLine("SELECT B.Num_Par, @NumDoc_Detail, B.Clave, B.pCantidad, B.pCantidad, B.PrecioUnitario, B.pCantidad * B.PrecioUnitario, '', B.Descripcion, B.Descuento, ")
             query.AppendLine("CONVERT(VARCHAR(12), GETDATE(), 102), '', CONVERT(VARCHAR(8), GETDATE(), 114), B.Num_Par * 256, @POS_PEDIDO, ")
             query.AppendFormat("'{0}' ", _Usuario)
             query.AppendLine("")
@@ -87,7 +88,7 @@ Public Class CLS_FacturasFijasDAL
             query.AppendLine("--*---MODIFICA LA VISIBILIDAD DE LAS FORMAS DOC---*")
             query.AppendLine("UPDATE ADMCAT_03 SET Activo = 1")
             query.AppendLine("")
-            query.AppendLine("SELECT @@dbname")
+            query.AppendLine("SELECT @POS_PEDIDO")
 
             Dim ReturnValue As Object
             ReturnValue = SqlHelper.ExecuteScalar(query.ToString(), ConnectionString)
