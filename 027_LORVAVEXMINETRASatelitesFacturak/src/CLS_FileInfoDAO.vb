@@ -71,7 +71,7 @@ Public Class CLS_FileInfoDAO
                     command.Parameters.AddWithValue("@Fecha", Format(FileInfo.Fecha, "yyyy-MM-dd"))
                     command.Parameters.AddWithValue("@FolioSerie", If(FileInfo.FolioSerie, String.Empty))
                     connection.Open()
-                    Dim newID As Integer = CInt(command.ExecuteScalar())
+                    Dim newID As Integer = command.ExecuteNonQuery()
                     connection.Close()
 
                     Return newID
