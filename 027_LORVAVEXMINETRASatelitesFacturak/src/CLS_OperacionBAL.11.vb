@@ -97,13 +97,11 @@ Partial Public Class CLS_OperacionBAL
             For Each PrT In cfd.GetType.GetProperties
 
                 If PrT.CanRead Then
-                    ' Placeholders are "{entidad." plus the lowercased property name, matched
-                    ' case-sensitively. The key has no closing delimiter, so it also matches the
-                    ' start of any longer placeholder with the same prefix.
-                    find = String.Format("{0}{1}", "{entidad.", PrT.Name.ToLower)
-                    ' A readable property whose value is Nothing raises NullReferenceException
-                    ' here.
-                    repl = PrT.GetValue(cfd, Nothing).ToString
+                    ' Placeholders are "{entidad." plus the lowercased property name and a closing
+                    ' brace, matched case-sensitively.
+                    find = String.Format("{0}{1}{2}", "{entidad.", PrT.Name.ToLower, "}")
+                    ' A readable property whose value is Nothing is replaced by an empty string.
+                    repl = Convert.ToString(PrT.GetValue(cfd, Nothing))
 
                     text = text.Replace(find, repl)
 
@@ -154,7 +152,7 @@ Partial Public Class CLS_OperacionBAL
             If Not dtSerie Is Nothing AndAlso dtSerie.Rows.Count > 0 Then
                 dtSerie.TableName = "SERIE"
                 For Each dcol As DataColumn In dtSerie.Columns
-                    find = String.Format("{0}{1}", "{SERIE.", dcol.ColumnName.ToLower)
+                    find = String.Format("{0}{1}{2}", "{SERIE.", dcol.ColumnName.ToLower, "}")
                     ' Only the first series row is used.
                     repl = dtSerie.Rows(0)(dcol.ColumnName).ToString()
                     text = text.Replace(find, repl)
@@ -165,7 +163,7 @@ Partial Public Class CLS_OperacionBAL
             If Not dtHeader Is Nothing AndAlso dtHeader.Rows.Count > 0 Then
                 dtHeader.TableName = "HEADER"
                 For Each dcol As DataColumn In dtHeader.Columns
-                    find = String.Format("{0}{1}", "{HEADER.", dcol.ColumnName.ToLower)
+                    find = String.Format("{0}{1}{2}", "{HEADER.", dcol.ColumnName.ToLower, "}")
                     ' Only the first header row is used.
                     repl = dtHeader.Rows(0)(dcol.ColumnName).ToString()
                     text = text.Replace(find, repl)
@@ -185,13 +183,14 @@ Partial Public Class CLS_OperacionBAL
 
             ' InStr is 1-based and returns 0 when not found. Subtracting 1 gives the zero-based
             ' index that Substring and Remove expect. Only the first occurrence of each marker
-            ' counts, and a missing marker leads to a negative index and an exception.
+            ' counts, and without both markers in order the detail block is skipped.
             inicio_template = InStr(text, find_template) - 1
-            final_template = InStr(text, find_template_fin) + 10
+            final_template = InStr(text, find_template_fin) + 21
 
-            ini_complemento = InStr(text, find_template) + 10
+            ini_complemento = InStr(text, find_template) + 21
             fin_complemento = InStr(text, find_template_fin) - 1
 
+            If inicio_template >= 0 AndAlso fin_complemento >= ini_complemento Then
             Dim stemplate As String = text.Substring(ini_complemento, fin_complemento - ini_complemento)
             Dim template_linea As String = stemplate
 
@@ -205,7 +204,7 @@ Partial Public Class CLS_OperacionBAL
 
                 For Each dcol As DataColumn In dtDetail.Columns
 
-                    find = String.Format("{0}{1}", "{DETALLE.", dcol.ColumnName.ToLower)
+                    find = String.Format("{0}{1}{2}", "{DETALLE.", dcol.ColumnName.ToLower, "}")
 
                     repl = dr(dcol.ColumnName).ToString
 
@@ -219,6 +218,7 @@ Partial Public Class CLS_OperacionBAL
             ' The marker span is replaced by the concatenated copies; with no detail rows the
             ' block is simply removed.
             text = text.Remove(inicio_template, final_template - inicio_template).Insert(inicio_template, template_addenda)
+            End If
 
 
             ' The stored addenda is trimmed, but the returned text is not.
