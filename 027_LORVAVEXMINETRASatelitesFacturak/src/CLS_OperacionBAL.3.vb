@@ -643,10 +643,9 @@ Partial Public Class CLS_OperacionBAL
                             QRCodeBAL.ConnectionString = ConnectionString
                         End If
 
-                        ' OperacionInfo.Version was just set from the generated voucher. For 3.2
-                        ' it notifies through FoliosControlInfo, which outside CFD 3.3 is the
-                        ' empty instance created above.
-                        If OperacionInfo.Version = "3.2" Then
+                        ' For CFD 3.3 it notifies through FoliosControlInfo, which was loaded
+                        ' above. Other versions notify through the serie.
+                        If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD_33 Then
 
                             FoliosControlBAL.NotifyCantidadFolios(FoliosControlInfo, EstuderConfig)
                         Else
@@ -654,16 +653,17 @@ Partial Public Class CLS_OperacionBAL
                         End If
 
                         If Not String.IsNullOrEmpty(ExceptionMsg) Then
-                            ' Addenda errors caught earlier are raised only here, after the
+                            ' Addenda errors caught earlier are raised here, after the
                             ' voucher is committed, so the caller gets an exception even though
                             ' the invoice exists. Only the last addenda error survives, and when
-                            ' SaveComprobante is False the message is never raised.
+                            ' SaveComprobante is False the message is raised before returning.
                             Throw (New Exception(ExceptionMsg))
                         End If
                     End If
 
                     ' With SaveComprobante False the voucher is returned unsaved and the
                     ' transaction is never committed.
+                    If Not SaveComprobante AndAlso Not String.IsNullOrEmpty(ExceptionMsg) Then Throw New Exception(ExceptionMsg)
                     Return ObjectComprobante
                 Else
                     ' The provider returned no result, so the rollback in the catch below undoes
