@@ -67,7 +67,7 @@ Partial Public Class CLS_OperacionBAL
             ' InvoiceDate's day with the current clock time. Example: a FechaFactura two days ago
             ' at 16:30 is sent as that moment, while one from four days ago is not used.
             If OperacionInfo.FechaFactura <= Now AndAlso OperacionInfo.FechaFactura >= Now.AddHours(-72) Then
-                comprobante.Fecha = IIf(Not String.IsNullOrWhiteSpace(Sucursales(0).ZonaHoraria), TimeZoneInfo.ConvertTimeBySystemTimeZoneId(OperacionInfo.FechaFactura, Sucursales(0).ZonaHoraria), OperacionInfo.FechaFactura)
+                comprobante.Fecha = If(Not String.IsNullOrWhiteSpace(Sucursales(0).ZonaHoraria), TimeZoneInfo.ConvertTimeBySystemTimeZoneId(OperacionInfo.FechaFactura, Sucursales(0).ZonaHoraria), OperacionInfo.FechaFactura)
             End If
             comprobante.CondicionesDePago = OperacionInfo.CondicionesPago
             comprobante.Descuento = Convert.ToDouble(OperacionInfo.DescuentoImporte)
@@ -128,8 +128,8 @@ Partial Public Class CLS_OperacionBAL
                         ' stored line amounts are in pesos and are divided by Paridad, while
                         ' Cantidad stays as is. Example: Importe 2000 at Paridad 20 becomes 100,
                         ' and ValorUnitario is divided the same way.
-                        If Not (String.Compare(OperacionInfo.Moneda, CFDLib.Enumerations.monedas.MXN, True) = 0 OrElse
-                           String.Compare(OperacionInfo.Moneda, CFDLib.Enumerations.monedas.PESOS, True) = 0) Then
+                        If Not (String.Compare(OperacionInfo.Moneda.Trim, CFDLib.Enumerations.monedas.MXN, True) = 0 OrElse
+                           String.Compare(OperacionInfo.Moneda.Trim, CFDLib.Enumerations.monedas.PESOS, True) = 0) Then
                             .ValorUnitario /= Convert.ToDouble(OperacionInfo.Paridad)
                             .Importe /= Convert.ToDouble(OperacionInfo.Paridad)
                         End If
@@ -346,7 +346,7 @@ Partial Public Class CLS_OperacionBAL
                     tLocal.Importe = tLocal.Importe / Convert.ToDouble(OperacionInfo.Paridad)
                 End If
                 comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Add(tLocal)
-                comprobante.Complemento.ImpuestosLocales.TotaldeTraslados = tLocal.Importe
+                comprobante.Complemento.ImpuestosLocales.TotaldeTraslados = comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Sum(Function(t) t.Importe)
             End If
             comprobante.ComplementoDetallista = Me.InformeComplementoDetallistaAddenda(OperacionInfo, AddendaInfo)
 
