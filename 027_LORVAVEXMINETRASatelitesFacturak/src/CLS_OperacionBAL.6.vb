@@ -316,11 +316,10 @@ Partial Public Class CLS_OperacionBAL
                         End If
 
                         comprobanteCFD.Impuestos.TotalImpuestosTraslados += nuevoTraslado.Importe
-                        ' The summary keeps one entry per tax code. The first line's TipoFactor
-                        ' and TasaOCuota stay, and later lines only add their Importe. So lines
-                        ' with different IEPS rates are summed under the first line's rate.
-                        If (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "003").Count > 0 Then
-                            Dim iva_existe As Traslado = (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "003").First
+                        ' The summary keeps one entry per tax code, TipoFactor and TasaOCuota.
+                        ' Later lines that share all three only add their Importe.
+                        If (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "003" AndAlso item.TipoFactor = nuevoTraslado.TipoFactor AndAlso item.TasaOCuota = nuevoTraslado.TasaOCuota).Count > 0 Then
+                            Dim iva_existe As Traslado = (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "003" AndAlso item.TipoFactor = nuevoTraslado.TipoFactor AndAlso item.TasaOCuota = nuevoTraslado.TasaOCuota).First
                             iva_existe.Importe = iva_existe.Importe + nuevoTraslado.Importe
                         Else
                             Dim nuevo_iva As New CFDLib.Entities.Cfd33.Traslado
@@ -352,10 +351,11 @@ Partial Public Class CLS_OperacionBAL
                     nuevoTraslado.Base = Round(nuevoConcepto.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) + Round(aux_totaliepstrasladado, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) - Round(adapter.DescuentoImporte, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
 
                     ' A positive BaseGravada replaces the line import as the starting point of the
-                    ' IVA base. It is converted when Moneda is not exactly MXN.
+                    ' IVA base. It is converted when Moneda is neither MXN nor MXP.
                     If partida.BaseGravada > 0 Then
                         Dim importe_basegravada As Decimal = partida.BaseGravada
-                        If OperacionInfo.Moneda <> Monedas.MXN Then
+                        If String.Compare(OperacionInfo.Moneda, Monedas.MXP, True) <> 0 AndAlso _
+                              String.Compare(OperacionInfo.Moneda, Monedas.MXN, True) <> 0 Then
                             importe_basegravada /= OperacionInfo.Paridad
                         End If
                         nuevoTraslado.Base = Round(importe_basegravada, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) + Round(aux_totaliepstrasladado, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) - Round(adapter.DescuentoImporte, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
@@ -383,10 +383,10 @@ Partial Public Class CLS_OperacionBAL
 
                         'Si ya existe en el arreglo traslados el iva: lo sumamos
                         comprobanteCFD.Impuestos.TotalImpuestosTraslados += nuevoTraslado.Importe
-                        ' As with IEPS, the first IVA line fixes the summary's TipoFactor and
-                        ' rate, and later lines add their Importe.
-                        If (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "002").Count > 0 Then
-                            Dim iva_existe As Traslado = (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "002").First
+                        ' As with IEPS, the summary keeps one IVA entry per TipoFactor and
+                        ' rate, and later lines that share both add their Importe.
+                        If (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "002" AndAlso item.TipoFactor = nuevoTraslado.TipoFactor AndAlso item.TasaOCuota = nuevoTraslado.TasaOCuota).Count > 0 Then
+                            Dim iva_existe As Traslado = (From item In comprobanteCFD.Impuestos.Traslados.Traslado Where item.Impuesto = "002" AndAlso item.TipoFactor = nuevoTraslado.TipoFactor AndAlso item.TasaOCuota = nuevoTraslado.TasaOCuota).First
                             iva_existe.Importe = iva_existe.Importe + nuevoTraslado.Importe
                         Else
                             Dim nuevo_iva As New CFDLib.Entities.Cfd33.Traslado
@@ -556,7 +556,7 @@ Partial Public Class CLS_OperacionBAL
                 traslado_local_amb.Importe = Round(traslado_local_amb.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
 
                 comprobanteCFD.Complemento.ImpuestosLocales.TrasladosLocales.Add(traslado_local_amb)
-                comprobanteCFD.Complemento.ImpuestosLocales.TotaldeTraslados = traslado_local_amb.Importe
+                comprobanteCFD.Complemento.ImpuestosLocales.TotaldeTraslados += traslado_local_amb.Importe
                 total_impuestos_locales_trasladados_amb = traslado_local_amb.Importe
             End If
 
@@ -600,7 +600,7 @@ Partial Public Class CLS_OperacionBAL
                 traslado_local_bajo_norma.Importe = Round(traslado_local_bajo_norma.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
 
                 comprobanteCFD.Complemento.ImpuestosLocales.TrasladosLocales.Add(traslado_local_bajo_norma)
-                comprobanteCFD.Complemento.ImpuestosLocales.TotaldeTraslados = traslado_local_bajo_norma.Importe
+                comprobanteCFD.Complemento.ImpuestosLocales.TotaldeTraslados += traslado_local_bajo_norma.Importe
                 total_impuestos_locales_trasladados = traslado_local_bajo_norma.Importe
             End If
 
@@ -639,7 +639,7 @@ Partial Public Class CLS_OperacionBAL
                             traslado_local_bajo_norma.Importe = Round(traslado_local_bajo_norma.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
 
                             comprobanteCFD.Complemento.ImpuestosLocales.TrasladosLocales.Add(traslado_local_bajo_norma)
-                            comprobanteCFD.Complemento.ImpuestosLocales.TotaldeTraslados = traslado_local_bajo_norma.Importe
+                            comprobanteCFD.Complemento.ImpuestosLocales.TotaldeTraslados += traslado_local_bajo_norma.Importe
                             total_impuestos_locales_by_NAID += traslado_local_bajo_norma.Importe
                         End If
                     Next
@@ -795,13 +795,13 @@ Partial Public Class CLS_OperacionBAL
                                 If (efectivaImporte >= limSu And efectivaImporte <= limInf) Then
                                     traslado_temp.Importe = CDec(efectivaImporte)
 
-                                    ' The summary list holds at most one "002" entry, so this loop
-                                    ' adds the cent once, and only to a Tasa entry with a positive
-                                    ' rate. The header total and that entry move together with the
-                                    ' concept's IVA.
+                                    ' The summary list holds at most one "002" Tasa entry per rate,
+                                    ' so this loop adds the cent once, and only to the Tasa entry
+                                    ' with this line's positive rate. The header total and that
+                                    ' entry move together with the concept's IVA.
                                     comprobanteCFD.Impuestos.TotalImpuestosTraslados += diezCentavo
                                     For Each t As Traslado In comprobanteCFD.Impuestos.Traslados.Traslado
-                                        If t.Impuesto = "002" AndAlso t.TipoFactor = "Tasa" AndAlso t.TasaOCuota > 0 Then
+                                        If t.Impuesto = "002" AndAlso t.TipoFactor = "Tasa" AndAlso t.TasaOCuota > 0 AndAlso t.TasaOCuota = traslado_temp.TasaOCuota Then
                                             t.Importe += diezCentavo
                                         End If
                                     Next
