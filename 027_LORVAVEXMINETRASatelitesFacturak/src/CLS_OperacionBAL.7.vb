@@ -34,7 +34,7 @@ Partial Public Class CLS_OperacionBAL
                         ' always match the receipt being built.
                         _CfdAddendaDetallista.amountTotalAmount = Convert.ToDouble(OperacionInfo.TotalImporte)
                         _CfdAddendaDetallista.specialServicesTypeOfTotalAllowanceCharge = _tbl.Rows(0)("specialservicestypeoftotalallowancecharge").ToString
-                        _CfdAddendaDetallista.amountOfTotalAllowanceCharge = Convert.ToDouble(OperacionInfo.Subtotal)
+                        _CfdAddendaDetallista.amountOfTotalAllowanceCharge = Convert.ToDouble(OperacionInfo.DescuentoImporte)
                     Else
 
                         ' These two receivers get fixed identifiers. The RFC is trimmed before
@@ -191,6 +191,10 @@ Partial Public Class CLS_OperacionBAL
         Dim CompaniaInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = (New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = ConnectionString}).GetCompaniaInfo
         If CompaniaInfo Is Nothing Then Throw New Exception("No puede obtenerse la configuración general de la compañía.")
 
+        If MOD_General.gGeneralConfig Is Nothing Then
+            MOD_General.gGeneralConfig = (New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}).LoadGeneralConfiguracion
+        End If
+
         Dim Comprobante As Object
         ' CFDI 3.3 uses its own conversion. All other versions share Convert2Comprobante.
         If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
@@ -204,10 +208,6 @@ Partial Public Class CLS_OperacionBAL
         Dim OneCFD3 As CFDLib.CFD3 = Nothing
         Dim OneTraslado As New CFDLib.CFD
         Dim Traslado As New CFDLib.Entities.TrasladoEntity
-
-        If MOD_General.gGeneralConfig Is Nothing Then
-            MOD_General.gGeneralConfig = (New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}).LoadGeneralConfiguracion
-        End If
 
         Dim m_ConfiguracionInfo As New CFDLib.Entities.ConfiguracionEntity
         With m_ConfiguracionInfo
@@ -360,6 +360,7 @@ Partial Public Class CLS_OperacionBAL
                 ' The fake stamp is inserted into the generated XML here, so the preview looks
                 ' stamped without ever being issued. Everything after this line works on the
                 ' stamped text.
+                If rCFD Is Nothing Then Throw New Exception("Error al generar el comprobante")
                 rCFD.CFDXML = Cfd3.GetXMLWithFakeTimbre(rCFD.CFDXML)
                 rCFD.Fecha = CDate(Comprobante.Fecha)
                 ' Anything before the XML declaration is cut off, so the stored text starts at
@@ -422,10 +423,10 @@ Partial Public Class CLS_OperacionBAL
             oAddenda = _AddendaInfo
             oAddenda.Rfc = OperacionInfo.Receptor.Rfc
 
-            Dim _Addenda As CLS_AddendaInfo = (New CLS_AddendaBAL).GetAddenda(oAddenda)
+            Dim _Addenda As CLS_AddendaInfo = (New CLS_AddendaBAL With {.ConnectionString = ConnectionString}).GetAddenda(oAddenda)
             oAddenda = _Addenda
             GetAddendaToCfd(pCfd, OperacionInfo, oAddenda)
-
+            Return oAddenda
 
         Catch ex As Exception
             Throw ex
