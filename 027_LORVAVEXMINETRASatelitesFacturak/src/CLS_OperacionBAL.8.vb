@@ -26,7 +26,7 @@ Partial Public Class CLS_OperacionBAL
 
                 ' The addenda step changes CfdInfo.CFDXML in place. Only that field is copied back
                 ' on the next line.
-                Call GetAddendaToCfd(mLorvavexComprobante, OperacionInfo, AddendaInfo)
+                GetAddendaToCfd = GetAddendaToCfd(mLorvavexComprobante, OperacionInfo, AddendaInfo)
                 ComprobanteInfo.CFDXML = mLorvavexComprobante.CFDXML
             Else
                 ' A missing voucher is an error here rather than a silent skip.
@@ -64,7 +64,7 @@ Partial Public Class CLS_OperacionBAL
                 If AddendaInfo.AddendaBookId = 0 OrElse (AddendaInfo.AddendaBookId > 0 AndAlso mAddendaBAL.GetAddendaDocumentId(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId) <> 0) Then
                     lIndex = CfdInfo.CFDXML.IndexOf("<Addenda")
                     If lIndex > 0 Then
-                        CfdInfo.CFDXML = CfdInfo.CFDXML.Substring(lIndex, CfdInfo.CFDXML.Length - lIndex)
+                        CfdInfo.CFDXML = CfdInfo.CFDXML.Remove(lIndex, CfdInfo.CFDXML.IndexOf("</Addenda>", lIndex) + "</Addenda>".Length - lIndex)
                     End If
 
                     Dim lObjAT As New BusinessLayer.CLS_AddendaTypeBAL
