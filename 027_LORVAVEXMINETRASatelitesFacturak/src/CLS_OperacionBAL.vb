@@ -145,7 +145,9 @@ Partial Public Class CLS_OperacionBAL
 
 	Public Function GetOperacionByComprobante(ByVal SerieInfo As CLS_SerieInfo, ByVal OperationBookId As Integer, ByVal OperationId As Integer) As CLS_OperacionInfo
 		Try
-			Me.m_OperacionDAO = New CLS_OperacionDAO
+			Dim OperacionDAO As New CLS_OperacionDAO
+			OperacionDAO.ConnectionString = ConnectionString
+			Me.m_OperacionDAO = OperacionDAO
 			Dim OperacionInfo As New CLS_OperacionInfo
 			OperacionInfo.Id = OperationId
 			OperacionInfo = Me.m_OperacionDAO.GetOperacionByComprobante(SerieInfo, OperationBookId, OperacionInfo.Id)
@@ -161,7 +163,7 @@ Partial Public Class CLS_OperacionBAL
             OperacionDAO.ConnectionString = ConnectionString
             Me.m_OperacionDAO = OperacionDAO
             Dim OperacionInfo As New CLS_OperacionInfo
-            OperacionInfo.Id = Num_Doc
+            Integer.TryParse(Num_Doc, OperacionInfo.Id)
             OperacionInfo = Me.m_OperacionDAO.GetOperacionByComprobantePago(Num_Doc, ConnString)
             Return OperacionInfo
         Catch ex As Exception
@@ -195,7 +197,9 @@ Partial Public Class CLS_OperacionBAL
 
     Public Function GetOperacionesPendientesTablePorUsuario() As DataTable
 		Try
-			Me.m_OperacionDAO = New CLS_OperacionDAO
+			Dim OperacionDAO As New CLS_OperacionDAO
+			OperacionDAO.ConnectionString = ConnectionString
+			Me.m_OperacionDAO = OperacionDAO
             Dim TblComp As DataTable = Me.m_OperacionDAO.GetOperacionesTable(False, String.Empty, Nothing)
 
 			'Filtramos por el usuario logeado
@@ -218,7 +222,9 @@ Partial Public Class CLS_OperacionBAL
 
 	Public Function GetLastOperacion(ByVal serie As String) As Integer
 		Try
-			Me.m_OperacionDAO = New CLS_OperacionDAO
+			Dim OperacionDAO As New CLS_OperacionDAO
+			OperacionDAO.ConnectionString = ConnectionString
+			Me.m_OperacionDAO = OperacionDAO
 			Return Me.m_OperacionDAO.GetLastOperacion(serie)
 		Catch ex As Exception
 			Throw ex
@@ -398,7 +404,9 @@ Partial Public Class CLS_OperacionBAL
 
 	Public Function GetOperacionTableSchema() As DataTable
 		Try
-			Me.m_OperacionDAO = New CLS_OperacionDAO
+			Dim OperacionDAO As New CLS_OperacionDAO
+			OperacionDAO.ConnectionString = ConnectionString
+			Me.m_OperacionDAO = OperacionDAO
             Return Me.m_OperacionDAO.GetOperacionTableSchema()
         Catch ex As Exception
 			Throw ex
@@ -407,7 +415,9 @@ Partial Public Class CLS_OperacionBAL
 
 	Public Function GetOperacionDetailTableSchema() As DataTable
 		Try
-			Me.m_OperacionDAO = New CLS_OperacionDAO
+			Dim OperacionDAO As New CLS_OperacionDAO
+			OperacionDAO.ConnectionString = ConnectionString
+			Me.m_OperacionDAO = OperacionDAO
 			Return Me.m_OperacionDAO.GetOperacionDetailTableSchema()
 		Catch ex As Exception
 			Throw ex
