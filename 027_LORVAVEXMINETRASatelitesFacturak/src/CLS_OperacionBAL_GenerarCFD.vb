@@ -48,10 +48,9 @@ Partial Public Class CLS_OperacionBAL
                 For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                     .SubTotal += Convert.ToDouble(Nomina.TotalPercepciones + Nomina.TotalOtrosPagos)
                 Next
-                ' The first entry's Total is compared against sums over the whole list, with both
-                ' sides rounded to two decimals. For example, 1500.004 and 1500.00 match. An empty
-                ' list makes ListaNomina(0) throw, and the Catch below rewraps that.
-                Dim __Monto As Decimal = Math.Round(ListaNomina(0).Total, 2)
+                ' The summed Total of all entries is compared against sums over the whole list, with
+                ' both sides rounded to two decimals. For example, 1500.004 and 1500.00 match.
+                Dim __Monto As Decimal = Math.Round(CDec(ListaNomina.Sum(Function(n) n.Total)), 2)
                 Dim __TotalCalculado As Decimal = Math.Round(.SubTotal - .Descuento, 2)
                 If __Monto <> __TotalCalculado Then
                     Throw New Exception("El Monto Neto a Pagar no puede ser distinto a la suma de todas las percepciones y deducciones.")
@@ -129,21 +128,21 @@ Partial Public Class CLS_OperacionBAL
                     ' the same discount.
                     descuento = .Descuento
                 Next
-                .FormaPago = "PAGO EN UNA SOLA EXHIBICION"
-                .MetodoPago = "PPD"
+                .FormaPago = "99"
+                .MetodoPago = "PUE"
                 For Each Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity In ListaNomina
                     .SubTotal += (Nomina.TotalPercepciones + Nomina.TotalOtrosPagos)
                 Next
-                Dim __Monto As Decimal = (ListaNomina(0).Total)
+                Dim __Monto As Decimal = CDec(ListaNomina.Sum(Function(n) n.Total))
                 Dim __TotalCalculado As Decimal = ((.SubTotal - .Descuento))
                 ' This comparison has no rounding, unlike the 3.2 builder. A difference of 0.001
-                ' between the first entry's Total and SubTotal minus Descuento throws.
-                If (ListaNomina(0).Total <> ((.SubTotal - .Descuento))) Then
+                ' between the summed Total of all entries and SubTotal minus Descuento throws.
+                If (__Monto <> ((.SubTotal - .Descuento))) Then
                     Throw New Exception("El total " + (.SubTotal).ToString + " con descuento " + (.Descuento).ToString + " no es igual al Monto Neto que se detalla abajo: ")
                 End If
 
                 .Total = .SubTotal - .Descuento
-                .TipoDeComprobante = "E"
+                .TipoDeComprobante = "N"
                 .Conceptos = New CFDLib.Entities.Cfd33.Conceptos
                 .Conceptos.Concepto = New List(Of CFDLib.Entities.Cfd33.Concepto)
                 Dim __ConceptoEntity As New CFDLib.Entities.Cfd33.Concepto
@@ -345,7 +344,7 @@ Partial Public Class CLS_OperacionBAL
                     cdet.alternatePartyIdentification = dtAB.Rows(0)("alternatePartyIdentification").ToString
                     cdet.amountTotalAmount = OperIx.TotalImporte
                     cdet.specialServicesTypeOfTotalAllowanceCharge = dtAB.Rows(0)("descuentoTipoPromocion").ToString
-                    cdet.amountOfTotalAllowanceCharge = OperIx.Subtotal
+                    cdet.amountOfTotalAllowanceCharge = OperIx.DescuentoImporte
                 Else
                     ' The two fixed receiver RFCs use constant location numbers. They take the
                     ' reference date from Observaciones5 and the allowance amount from
