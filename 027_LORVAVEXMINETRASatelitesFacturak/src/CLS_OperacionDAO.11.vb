@@ -35,9 +35,9 @@ Partial Public Class CLS_OperacionDAO
                     _OperacionInfo.CondicionesPago = IIf(Not IsDBNull(_Row("asiCondicionPago").ToString()), _Row("asiCondicionPago").ToString(), "")
                     _OperacionInfo.MotivoDescuento = IIf(Not IsDBNull(_Row("asiMotivoDescuento").ToString()), _Row("asiMotivoDescuento").ToString(), "")
                     _OperacionInfo.MetodoPago = IIf(Not IsDBNull(_Row("asiMetodoPago").ToString()), _Row("asiMetodoPago").ToString(), "")
-                    ' NumeroOrden likewise ends as an empty string, not "0", when the column is
-                    ' null, because the text conversion happens before the test.
-                    _OperacionInfo.NumeroOrden = IIf(Not IsDBNull(_Row("asiNumeroOrden").ToString()), _Row("asiNumeroOrden").ToString(), "0")
+                    ' NumeroOrden is tested on the raw column, so a null column ends as "0"
+                    ' rather than an empty string.
+                    _OperacionInfo.NumeroOrden = IIf(Not IsDBNull(_Row("asiNumeroOrden")), _Row("asiNumeroOrden").ToString(), "0")
                     ' ToString of DBNull is empty, so a null currency becomes an empty string.
                     ' Trim strips padding from the stored value.
                     _OperacionInfo.Moneda = _Row("asiMoneda").ToString().Trim()
