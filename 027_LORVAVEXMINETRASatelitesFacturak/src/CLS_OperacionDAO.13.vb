@@ -35,11 +35,11 @@ Partial Public Class CLS_OperacionDAO
                     oOperacionInfo = New CLS_OperacionInfo
                     oOperacionInfo.Id = row.Item(p.a(917053805))
                     oOperacionInfo.FechaFactura = row(p.a(917116948))
-                    oOperacionInfo.FormaPago = IIf(Not IsDBNull(row(p.a(917071562)).ToString()), row(p.a(917071562)).ToString(), p.a(917048773))
-                    oOperacionInfo.CondicionesPago = IIf(Not IsDBNull(row(p.a(917066497)).ToString()), row(p.a(917066497)).ToString(), p.a(917048773))
-                    oOperacionInfo.MotivoDescuento = IIf(Not IsDBNull(row(p.a(917066416)).ToString()), row(p.a(917066416)).ToString(), p.a(917048773))
-                    oOperacionInfo.MetodoPago = IIf(Not IsDBNull(row(p.a(917076435)).ToString()), row(p.a(917076435)).ToString(), p.a(917048773))
-                    oOperacionInfo.NumeroOrden = IIf(Not IsDBNull(row(p.a(917213041)).ToString()), row(p.a(917213041)).ToString(), p.a(917067077))
+                    oOperacionInfo.FormaPago = IIf(Not IsDBNull(row(p.a(917071562))), row(p.a(917071562)).ToString(), p.a(917048773))
+                    oOperacionInfo.CondicionesPago = IIf(Not IsDBNull(row(p.a(917066497))), row(p.a(917066497)).ToString(), p.a(917048773))
+                    oOperacionInfo.MotivoDescuento = IIf(Not IsDBNull(row(p.a(917066416))), row(p.a(917066416)).ToString(), p.a(917048773))
+                    oOperacionInfo.MetodoPago = IIf(Not IsDBNull(row(p.a(917076435))), row(p.a(917076435)).ToString(), p.a(917048773))
+                    oOperacionInfo.NumeroOrden = IIf(Not IsDBNull(row(p.a(917213041))), row(p.a(917213041)).ToString(), p.a(917067077))
                     ' An empty currency, or one equal to the marker value, is replaced by the
                     ' default currency. Any other value is trimmed before it is stored.
                     oOperacionInfo.Moneda = IIf(String.IsNullOrEmpty(row(p.a(917066874)).ToString()) = True OrElse row(p.a(917066874)).ToString() = p.a(916992451), p.a(917098142), row(p.a(917066874)).ToString().Trim())
