@@ -34,7 +34,7 @@ Partial Public Class CLS_OperacionDAO
             If String.IsNullOrEmpty(OperacionInfo.NumeroControl.Trim()) Then
                 query = String.Format(Constantes.SELECT_OPERACION_BY_ORDEN_DE_VENTA, HeaderTableName, OperacionInfo.Id)
             Else
-                query = String.Format(Constantes.SELECT_OPERACION_BY_NUMERO_CONTROL, HeaderTableName, OperacionInfo.NumeroControl)
+                query = String.Format(Constantes.SELECT_OPERACION_BY_NUMERO_CONTROL, HeaderTableName, OperacionInfo.NumeroControl.Replace("'", "''"))
             End If
 
             Dim dt As System.Data.DataTable = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(query, ConnectionString)
@@ -52,11 +52,11 @@ Partial Public Class CLS_OperacionDAO
                     eOperacionInfo.Id = CInt(dr("ASOC11"))
                     eOperacionInfo.FechaFactura = CDate(dr("CTRL_ENTR_COML"))
 
-                    eOperacionInfo.FormaPago = CType(IIf(Not IsDBNull(dr("CTRL_CVTA").ToString()), dr("CTRL_CVTA").ToString(), "PPD"), String)
-                    eOperacionInfo.CondicionesPago = CType(IIf(Not IsDBNull(dr("CTRL_DIAS").ToString()), dr("CTRL_DIAS").ToString(), "PPD"), String)
-                    eOperacionInfo.MotivoDescuento = CType(IIf(Not IsDBNull(dr("COND_PG").ToString()), dr("COND_PG").ToString(), "PPD"), String)
-                    eOperacionInfo.MetodoPago = CType(IIf(Not IsDBNull(dr("OBSERVACIONES").ToString()), dr("OBSERVACIONES").ToString(), "PPD"), String)
-                    eOperacionInfo.NumeroOrden = CType(IIf(Not IsDBNull(dr("INDICAR_LA_FORMA_DE_PAGO").ToString()), dr("INDICAR_LA_FORMA_DE_PAGO").ToString(), ""), String)
+                    eOperacionInfo.FormaPago = CType(IIf(Not IsDBNull(dr("CTRL_CVTA")), dr("CTRL_CVTA").ToString(), "PPD"), String)
+                    eOperacionInfo.CondicionesPago = CType(IIf(Not IsDBNull(dr("CTRL_DIAS")), dr("CTRL_DIAS").ToString(), "PPD"), String)
+                    eOperacionInfo.MotivoDescuento = CType(IIf(Not IsDBNull(dr("COND_PG")), dr("COND_PG").ToString(), "PPD"), String)
+                    eOperacionInfo.MetodoPago = CType(IIf(Not IsDBNull(dr("OBSERVACIONES")), dr("OBSERVACIONES").ToString(), "PPD"), String)
+                    eOperacionInfo.NumeroOrden = CType(IIf(Not IsDBNull(dr("INDICAR_LA_FORMA_DE_PAGO")), dr("INDICAR_LA_FORMA_DE_PAGO").ToString(), ""), String)
                     eOperacionInfo.Moneda = dr("LISTA").ToString().Trim()
                     eOperacionInfo.Paridad = CDec(IIf(Not IsDBNull(dr("CODIGO_NACIONAL_DEL_MINORISTA")), dr("CODIGO_NACIONAL_DEL_MINORISTA"), 0))
                     eOperacionInfo.ExpedidoEn.Nombre = CStr(IIf(Not IsDBNull(dr("NOMBRE_LARGO")), dr("NOMBRE_LARGO").ToString(), "N/A"))
