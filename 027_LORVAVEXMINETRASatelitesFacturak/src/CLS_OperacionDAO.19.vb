@@ -26,7 +26,7 @@ Partial Public Class CLS_OperacionDAO
 
 
             ' NUMERIC(12,2) holds up to 10 integer digits and 2 decimals, e.g. 12.50.
-            SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE {0} ADD {1} NUMERIC(12,2)", tableFacturaName, "DESCUENTOPCT"), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+            Return SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE {0} ADD {1} NUMERIC(12,2)", tableFacturaName, "DESCUENTOPCT"), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -41,7 +41,7 @@ Partial Public Class CLS_OperacionDAO
 
 
             ' Same column type as DESCUENTOPCT.
-            SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE {0} ADD {1} NUMERIC(12,2)", tableFacturaName, "IVAPCT"), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+            Return SqlHelper.ExecuteNonQuery(String.Format("ALTER TABLE {0} ADD {1} NUMERIC(12,2)", tableFacturaName, "IVAPCT"), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
