@@ -28,12 +28,12 @@ Partial Public Class CLS_OperacionDAO
 
                 ' Text fields get their definition records in CLS_DOC_GRL01.
                 Dim no_Campo As String = "Sit_Impresion"
-                Dim Cadena_existe As String = "[" & no_Campo & "]"
+                Dim Cadena_existe As String = "[" & no_Campo & "] VARCHAR(200) NULL"
                 If Not dt.Columns.Contains(no_Campo) Then
                     ' The comma goes in only from the second definition on. Every part
                     ' appended is non-blank, so a blank cadena means nothing has been added
                     ' yet. Example: with Sit_Impresion and OCR both missing, cadena becomes
-                    ' "[Sit_Impresion],[OCR]".
+                    ' "[Sit_Impresion] VARCHAR(200) NULL,[OCR] VARCHAR(200) NULL".
                     cadena &= IIf(cadena.Trim = String.Empty, Cadena_existe, "," & Cadena_existe)
                 End If
                 Dim campo_datos As New CLS_DOC_GRL01
@@ -74,7 +74,7 @@ Partial Public Class CLS_OperacionDAO
 
 
                 no_Campo = "OCR"
-                Cadena_existe = "[" & no_Campo & "]"
+                Cadena_existe = "[" & no_Campo & "] VARCHAR(200) NULL"
                 If Not dt.Columns.Contains(no_Campo) Then
                     cadena &= IIf(cadena.Trim = String.Empty, Cadena_existe, "," & Cadena_existe)
                 End If
@@ -109,7 +109,7 @@ Partial Public Class CLS_OperacionDAO
 
 
                 no_Campo = "Serie_Acreditacion"
-                Cadena_existe = "[" & no_Campo & "]"
+                Cadena_existe = "[" & no_Campo & "] VARCHAR(200) NULL"
                 If Not dt.Columns.Contains(no_Campo) Then
                     cadena &= IIf(cadena.Trim = String.Empty, Cadena_existe, "," & Cadena_existe)
                 End If
