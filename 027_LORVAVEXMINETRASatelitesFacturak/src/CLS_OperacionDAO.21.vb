@@ -305,7 +305,7 @@ Partial Public Class CLS_OperacionDAO
         Return Nothing
     End Function
     ''' <summary>
-    ''' Obtener el Schema de Sucursales 
+    ''' Obtener el Schema de Operaciones 
     ''' </summary>
     ''' <returns>Estructura</returns>
     Public Function GetOperacionTableSchema() As DataTable
@@ -316,7 +316,7 @@ Partial Public Class CLS_OperacionDAO
         ' Recuperando el contenido de la tabla 
         Try
             ' Obtener el ID de la Tabla segun el Libro 
-            sql = String.Format(p.a(917344934), tbl, CLS_SucursalDAO.BookName)
+            sql = String.Format(p.a(917344934), tbl, CLS_OperacionDAO.BookName)
             ' CInt turns a Nothing result into 0 and throws on DBNull or a non-numeric value.
             ' The table ID therefore has to come back as a number for the name lookup to work.
             kwik = CInt(ExecuteScalar(sql, Nothing, Nothing))
@@ -331,7 +331,7 @@ Partial Public Class CLS_OperacionDAO
         End Try
     End Function
     ''' <summary>
-    ''' Obtener el Schema de Sucursales Detail 
+    ''' Obtener el Schema de Operaciones Detail 
     ''' </summary>
     ''' <returns>Estructura</returns>
     Public Function GetOperacionDetailTableSchema() As DataTable
@@ -341,7 +341,7 @@ Partial Public Class CLS_OperacionDAO
         ' Recuperando el contenido de la tabla 
         Try
             ' Obtener el ID de la Tabla segun el Libro 
-            sql = String.Format(p.a(917344934), tbl, CLS_SucursalDAO.BookName)
+            sql = String.Format(p.a(917344934), tbl, CLS_OperacionDAO.BookName)
             kwik = CInt(ExecuteScalar(sql, Nothing, Nothing))
             ' Same book lookup as the header version, but the ID is resolved to the detail
             ' table.
