@@ -38,7 +38,7 @@ Partial Public Class CLS_OperacionDAO
             strBuilder.AppendLine(String.Format("UPDATE {0} F INNER JOIN operaciones_pagos P ON F.operacion_id=P.operacion_id INNER JOIN monedas M ON P.moneda_id=M.moneda_id SET P.tipo_cambio=1.0, P.moneda_id=18, P.no_parcialidad=1, P.noPagoFiscal=1 where F.moneda_id=100", tableName))
             strBuilder.AppendLine(String.Format(""))
             strBuilder.AppendLine(String.Format(""))
-            strBuilder.AppendLine(String.Format("UPDATE {0} F INNER JOIN operaciones O on F.pago_referenciado_id=o.referencia INNER JOIN operaciones_pagos P ON O.operacion_id=P.operacion_id INNER JOIN monedas M ON P.moneda_id=M.moneda_id SET P.moneda_id=F.moneda_id, P.noPagoFiscal=IFNULL((select max(noPagoFiscal)+1 from operaciones_pagos  where operacion_id=P.operacion_id), 1) WHERE  P.tipo_pago_id=2 AND M.clave_sat='MXN'", tableName))
+            strBuilder.AppendLine(String.Format("UPDATE {0} F INNER JOIN operaciones O on F.pago_referenciado_id=o.referencia INNER JOIN operaciones_pagos P ON O.operacion_id=P.operacion_id INNER JOIN (select operacion_id, max(noPagoFiscal) AS maxPago from operaciones_pagos group by operacion_id) X ON X.operacion_id=P.operacion_id INNER JOIN monedas M ON P.moneda_id=M.moneda_id SET P.moneda_id=F.moneda_id, P.noPagoFiscal=IFNULL(X.maxPago+1, 1) WHERE  P.tipo_pago_id=2 AND M.clave_sat='MXN'", tableName))
             strBuilder.AppendLine(String.Format(""))
             strBuilder.AppendLine(String.Format(""))
             strBuilder.AppendLine(String.Format(""))
