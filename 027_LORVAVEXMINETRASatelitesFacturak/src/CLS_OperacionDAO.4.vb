@@ -193,7 +193,7 @@ Partial Public Class CLS_OperacionDAO
                             descripcion = Nothing
 
                             'INSERTA SOLO SI NO EXISTE EL REGISTRO
-                            If complementoCCEId <= 0 Then
+                            If queryResult.Count = 0 Then
                                 CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(DataLayer.Complementos.CLS_ComercioExteriorDAO.BookName3, data, Nothing)
                             End If
                         End If
