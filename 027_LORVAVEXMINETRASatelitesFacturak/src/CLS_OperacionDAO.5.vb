@@ -74,7 +74,8 @@ Partial Public Class CLS_OperacionDAO
             gb.Update()
 
             ' Devuelve el Id insertado
-            Dim intComercio As Integer = CInt(gb.HeaderTable.Select("Master_Id = " & OperacionInfo.Id)(0).Item("Id"))
+            Dim drComercio() As DataRow = gb.HeaderTable.Select("Master_Id = " & OperacionInfo.Id)
+            Dim intComercio As Integer = CInt(drComercio(drComercio.Length - 1).Item("Id"))
             ' Position of the current good among this header's goods. The book is reloaded for
             ' each good, so after adding the third good (sec = 2) its row is Select(...)(2). This
             ' relies on the rows coming back in insertion order.
