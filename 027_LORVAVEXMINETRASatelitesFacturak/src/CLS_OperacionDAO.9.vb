@@ -65,7 +65,7 @@ Partial Public Class CLS_OperacionDAO
             fieldsvalues.Add(New CLS_FieldValues("CanceladoSAT", CStr(IIf(OperacionInfo.IsCancelledonSAT, 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
 
 
-            result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id)
+            result = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, fieldsvalues, Nothing, OperacionInfo.Id, Transaction)
             Return result
         Catch ex As Exception
             Throw ex
