@@ -22,7 +22,7 @@ Public Class CLS_OperacionInfo
     Protected m_SubTotal, m_DescuentoPorciento, m_DescuentoImporte As Decimal
     Protected m_IepsPorciento, m_IepsImporte, m_IvaRetenido, m_IsrRetenido As Decimal
     Protected m_IvaPorciento, m_IvaImporte As Decimal
-    Protected m_Total As Double
+    Protected m_Total As Decimal
     Protected m_ISHPorciento, m_ISHImporte As Decimal
     Protected _ImpLocRetenidoDesc As String
     Protected _ImpLocRetenidoTasa As Decimal
@@ -1499,20 +1499,125 @@ Public Class CLS_OperacionInfo
     Public Property cxcFolioPolizaCanc As String
 
     Property Observaciones11() As String
+        Get
+            Return m_Observaciones11
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones11 = value
+        End Set
+    End Property
     Property Observaciones12() As String
+        Get
+            Return m_Observaciones12
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones12 = value
+        End Set
+    End Property
     Property Observaciones13() As String
+        Get
+            Return m_Observaciones13
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones13 = value
+        End Set
+    End Property
     Property Observaciones14() As String
+        Get
+            Return m_Observaciones14
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones14 = value
+        End Set
+    End Property
     Property Observaciones15() As String
+        Get
+            Return m_Observaciones15
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones15 = value
+        End Set
+    End Property
     Property Observaciones16() As String
+        Get
+            Return m_Observaciones16
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones16 = value
+        End Set
+    End Property
     Property Observaciones17() As String
+        Get
+            Return m_Observaciones17
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones17 = value
+        End Set
+    End Property
     Property Observaciones18() As String
+        Get
+            Return m_Observaciones18
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones18 = value
+        End Set
+    End Property
     Property Observaciones19() As String
+        Get
+            Return m_Observaciones19
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones19 = value
+        End Set
+    End Property
     Property Observaciones20() As String
+        Get
+            Return m_Observaciones20
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones20 = value
+        End Set
+    End Property
     Property Observaciones21() As String
+        Get
+            Return m_Observaciones21
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones21 = value
+        End Set
+    End Property
     Property Observaciones22() As String
+        Get
+            Return m_Observaciones22
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones22 = value
+        End Set
+    End Property
     Property Observaciones23() As String
+        Get
+            Return m_Observaciones23
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones23 = value
+        End Set
+    End Property
     Property Observaciones24() As String
+        Get
+            Return m_Observaciones24
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones24 = value
+        End Set
+    End Property
     Property Observaciones25() As String
+        Get
+            Return m_Observaciones25
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones25 = value
+        End Set
+    End Property
     ''' <summary>
     ''' Not assigned in the constructor, so it starts False.
     ''' </summary>
