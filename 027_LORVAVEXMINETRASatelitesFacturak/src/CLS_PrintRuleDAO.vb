@@ -44,10 +44,10 @@ Public Class CLS_PrintRuleDAO : Inherits CLS_BaseDataObject
             ' instead of querying.
             If (Not String.IsNullOrEmpty(HeaderTableName)) AndAlso (Not String.IsNullOrEmpty(DetailTableName)) Then
 
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("select * from {0} with (nolock) where Id = {1}", HeaderTableName, Id), PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("select * from {0} with (nolock) where Id = {1}", HeaderTableName, Id), Me.ConnectionString)
                 ' Detail rows carry the header's Id, so the same filter fetches this rule's
                 ' conditions.
-                Dim dtFields As DataTable = SqlHelper.ExecuteDatatable(String.Format("select * from {0} with (nolock) where Id = {1}", DetailTableName, Id), PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                Dim dtFields As DataTable = SqlHelper.ExecuteDatatable(String.Format("select * from {0} with (nolock) where Id = {1}", DetailTableName, Id), Me.ConnectionString)
 
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                     objPrintRuleInfo = New CLS_RuleInfo
