@@ -172,7 +172,7 @@ Public Class CLS_PrintTemplateDAO
             If Not TemplateInfo Is Nothing Then
                 vTemplateInfo = New CLS_PrintTemplateInfo
                 With TemplateInfo
-                    vWhere = "WHERE "
+                    vWhere = String.Empty
                     ' A criterion is added only when its value differs from a fresh
                     ' CLS_PrintTemplateInfo, so an Id of 0 or an empty string means "not
                     ' filtered". Criteria are joined with AND.
@@ -192,7 +192,7 @@ Public Class CLS_PrintTemplateDAO
                     Dim vMaestra As New CLS_MAESTRA
                     vMaestra.ConnectionString = Me.ConnectionString
                     Dim vHeaderTableName As String = vMaestra.GetHeaderTableName(LibraryName:=BookName)
-                    Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} {1}", vHeaderTableName, vWhere), Me.ConnectionString)
+                    Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} {1}", vHeaderTableName, IIf(vWhere.Trim = String.Empty, String.Empty, "WHERE " & vWhere)), Me.ConnectionString)
                     If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                         ' The result is Nothing, not an empty list, when no row matches or
                         ' TemplateInfo is Nothing.
