@@ -25,7 +25,7 @@ Public Class CLS_PrintTemplateBAL
     Public Function Save(TemplateInfo As CLS_PrintTemplateInfo) As Integer
         Try
             Dim Result As Integer
-            gd = New CLS_PrintTemplateDAO
+            gd = New CLS_PrintTemplateDAO With {.ConnectionString = gd.ConnectionString}
             ' The match comes from GetPrintTemplate with the passed object, not from the
             ' incoming Id, so an Id set by the caller is replaced before saving.
             If Me.RefreshId(TemplateInfo) Then
