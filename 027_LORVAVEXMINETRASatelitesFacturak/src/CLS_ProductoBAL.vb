@@ -429,6 +429,6 @@ Public Class CLS_ProductoDAO
            ' Substring throw.
            Symbol = Table.Substring(5, Len(Table) - 5)
            ' This deletes template rows with Sequence 3 through 6.
-           Return SqlHelper.ExecuteNonQuery(String.Format("Delete from Cons_Fields where Symbol='{0}' and ([Sequence] > 2 and [Sequence] < 7)", LORVAVEX.EVRERA.GLOBAL.CONFIG.DbSystem, Symbol), ConnectionString)
+           Return SqlHelper.ExecuteNonQuery(String.Format("Delete from Cons_Fields where Symbol='{0}' and ([Sequence] > 2 and [Sequence] < 7)", Symbol), ConnectionString)
        End Function
 End Class
