@@ -152,7 +152,7 @@ Public Class CLS_SucursalDAO
             If _Dt.Columns.Count > 0 AndAlso _Columns > 0 Then
                 _ColPos = 0
                 _FieldName = "Nombre"
-                _FieldDescription = String.Format("Nombre de la razon social/nombre de la sucursal a reportar en la factura", _FieldName)
+                _FieldDescription = String.Format("Campo de Sucursal {0}", _FieldName)
                 Dim _Help As String = "Nombre de la razon social/nombre de la sucursal a reportar en la factura"
 
                 ' The column check and the template check run separately. A template field is
@@ -460,7 +460,8 @@ Public Class CLS_SucursalDAO
                 If Not _Filtros Is Nothing AndAlso _Filtros.Count > 0 Then
                     Dim _iFil As Integer = _Filtros.Count - 1
                     For _c = 0 To _iFil
-                        _Filtros(_c).FilterCollection.RemoveAt(_c)
+                        If Not _Filtros(_c).FilterCollection Is Nothing Then _Filtros(_c).FilterCollection.Clear()
+                        _Filtros(_c).Save()
                     Next
                 End If
 
@@ -475,7 +476,7 @@ Public Class CLS_SucursalDAO
                 Next
                 If Not _Filtros Is Nothing AndAlso _Filtros.Count > 0 Then
                     For _i = 0 To _Filtros.Count - 1
-                        .FilterCollection.RemoveAt(_i)
+                        If Not .FilterCollection Is Nothing Then .FilterCollection.Clear()
                     Next
                 End If
                 ' The collection is replaced here, so the saved filter contains only the details
@@ -506,9 +507,8 @@ Public Class CLS_SucursalDAO
     Public Function GetDocumentNumber() As Integer
         Dim _hdr As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
         Dim _table As String = _hdr.GetHeaderTableName(m_BookNamePrefix)
-        ' The query has no ORDER BY and no aggregate. The result is whichever ID the scalar call
-        ' yields from the returned rows.
-        Dim _sql As String = String.Format("SELECT ID FROM {0}", _table)
+        ' The query takes the highest ID in the table. An empty table yields a null value.
+        Dim _sql As String = String.Format("SELECT MAX(ID) FROM {0}", _table)
         Dim _val As Object = SqlHelper.ExecuteScalar(_sql, ConnectionString)
         Dim _max As Integer
         ' Returns 0 when the scalar is Nothing, not numeric, or not above zero. A numeric value
