@@ -485,9 +485,9 @@ Public Class CLS_TipoComprobanteBAL
                 itemId = _result.Item(0).Id
             Else
                 searchObject.Field1 = "Descripcion"
-                ' Both {0} placeholders in this query take BookId, and only rows with status = 1
-                ' are listed. TableName is stored separately on the help record.
-                searchObject.Code = String.Format("select ""{0}"" as 'Id', Descripcion from {0} where status = 1", BookId)
+                ' The Id placeholder takes BookId and the table placeholder takes TableName. Only
+                ' rows with status = 1 are listed. TableName is also stored on the help record.
+                searchObject.Code = String.Format("select ""{0}"" as 'Id', Descripcion from {1} where status = 1", BookId, TableName)
                 searchObject.Header1 = "TipoOperacion"
                 searchObject.TableName = TableName
                 searchObject.Id = oHelp.Insert(searchObject)
