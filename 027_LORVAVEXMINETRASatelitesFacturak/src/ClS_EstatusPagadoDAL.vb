@@ -128,7 +128,7 @@ Public Class ClS_EstatusPagadoDAL
                 Entity.Descripcion = "La factura se encuentra prepagada"
                 Entities.Add(Entity)
                 Entity = New ClS_EstatusPagadoInfo
-                Entity.Nombre = "Estatus Pagado"
+                Entity.Nombre = "POSTPAGO"
                 Entity.Descripcion = "La factura se encuentra postpagada"
                 Entities.Add(Entity)
                 Entity = New ClS_EstatusPagadoInfo
@@ -140,6 +140,7 @@ Public Class ClS_EstatusPagadoDAL
                     Me.Insert(Item)
                 Next
             End If
+            Return True
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
