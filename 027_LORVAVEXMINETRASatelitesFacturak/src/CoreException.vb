@@ -45,7 +45,7 @@ Public Class CoreException
             Dim securedSource As String = Funciones.sqlEscape(msource)
             Dim sqlStr As String = "Insert Into Satelite_ErrorHandler(EH_Fecha, EH_Mensaje, EH_Origen) "
             ' Now is read twice, once for the date and once for the time.
-            sqlStr = sqlStr + String.Format("Values('{0}','{1}','{2}','{3}')", Format(Now.Date, "dd/MM/yyyy"), Format(Now, "HH:mm:ss"), securedSource, securedMessage)
+            sqlStr = sqlStr + String.Format("Values('{0} {1}','{2}','{3}')", Format(Now.Date, "dd/MM/yyyy"), Format(Now, "HH:mm:ss"), securedMessage, securedSource)
 
             Using Connection As New SqlClient.SqlConnection(CONFIG.SystemConnectionString)
                 Using cmd As New SqlClient.SqlCommand(sqlStr, Connection)
