@@ -19,8 +19,7 @@ Public Class CLS_AgrupacionesDAL
 
     ''' <summary>
     ''' Every read method overwrites this field with the table name for the book. Insert and Update
-    ''' only check it, so on a new instance they write nothing and return 0 until a read, Delete or
-    ''' VerificaAgrupacionDefault has filled it.
+    ''' also fill it before checking it, and write nothing and return 0 when the book has no table.
     ''' </summary>
     Private strHeaderTableName As String = String.Empty
     ''' <summary>
@@ -339,7 +338,11 @@ Public Class CLS_AgrupacionesDAL
                     ' on "= 1".
                     FieldValues.Add(New CLS_FieldValues(Me.FieldName.IsDefault, CStr(IIf(.IsDefault = True, 1, 0))))
 
-                    ' Relies on strHeaderTableName left by an earlier call on this instance. The
+                    Dim oMaestraDAL As New CLS_MAESTRA
+                    oMaestraDAL.ConnectionString = Me._connectionString
+                    Me.strHeaderTableName = oMaestraDAL.GetHeaderTableName(Me.BookName)
+
+                    ' Resolves strHeaderTableName for the book first. The
                     ' value itself is not used here, because InsertinBook is given the book name.
                     If Not String.IsNullOrWhiteSpace(Me.strHeaderTableName) Then
                         ' The returned id comes from InsertinBook and is not read back from this
@@ -369,8 +372,12 @@ Public Class CLS_AgrupacionesDAL
                     FieldValues.Add(New CLS_FieldValues(Me.FieldName.TipoComprobante, .TipoComprobante))
                     FieldValues.Add(New CLS_FieldValues(Me.FieldName.IsDefault, CStr(IIf(.IsDefault = True, 1, 0))))
 
-                    ' Same rule as Insert: this needs a table name left by an earlier call on this
-                    ' instance. Otherwise nothing is updated and 0 is returned.
+                    Dim oMaestraDAL As New CLS_MAESTRA
+                    oMaestraDAL.ConnectionString = Me._connectionString
+                    Me.strHeaderTableName = oMaestraDAL.GetHeaderTableName(Me.BookName)
+
+                    ' Same rule as Insert: the table name is resolved first. If the book has
+                    ' none, nothing is updated and 0 is returned.
                     If Not String.IsNullOrWhiteSpace(Me.strHeaderTableName) Then
                         ' The row is located by .Id, so the entity must carry the identifier that
                         ' GetEntityObjects loaded.
