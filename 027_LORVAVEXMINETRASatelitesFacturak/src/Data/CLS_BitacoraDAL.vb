@@ -93,7 +93,7 @@ Namespace Data
                         If tblData.Rows.Count > 0 Then
                             Dim ListEntityObjects As New List(Of CLS_BitacoraInfo)
                             For Each rowData As DataRow In tblData.Rows
-                                ListEntityObjects.Add(GetEntityObjects(rowData))
+                                ListEntityObjects.Add(GetEntityObjects(rowData, FieldName))
                             Next
                             Return ListEntityObjects
                         End If
@@ -379,7 +379,7 @@ Namespace Data
                 End With
                 If Not String.IsNullOrEmpty(_TableName) Then
                     ' The scalar result goes through CInt, so a Nothing result becomes 0.
-                    Dim n As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("delete from {0} where Id = {1}", _TableName, Id), ConnectionString, 0))
+                    Dim n As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("delete from {0} where Id = {1}; select @@ROWCOUNT", _TableName, Id), ConnectionString, 0))
                     Return n
                 End If
 
