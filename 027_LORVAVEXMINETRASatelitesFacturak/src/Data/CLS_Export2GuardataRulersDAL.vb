@@ -121,7 +121,7 @@ Namespace Data
         Public Function Delete(ByVal Id As Integer) As Integer
             Try
                 ' Gives 0 without querying when no table name was resolved.
-                If (Not String.IsNullOrEmpty((Me._TableName))) Then Return CInt(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar(String.Format("Delete from {0} where Id = {1}", Me._TableName, Id), Me.ConnectionString, 0))
+                If (Not String.IsNullOrEmpty((Me._TableName))) Then Return CInt(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar(String.Format("Delete from {0} where Id = {1}; Select @@ROWCOUNT", Me._TableName, Id), Me.ConnectionString, 0))
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try
