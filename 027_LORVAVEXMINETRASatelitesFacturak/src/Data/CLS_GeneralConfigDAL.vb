@@ -346,8 +346,8 @@ Namespace Data
 
                 If Not String.IsNullOrEmpty(Me.m_Table) Then
                     ' Id is an Integer, so the formatted statement holds only digits. For example,
-                    ' Id 42 gives "Delete From <table> Where Id=42".
-                    Dim result As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("Delete From {0} Where Id={1}", Me.m_Table, Id),
+                    ' Id 42 gives "Delete From <table> Where Id=42; Select @@ROWCOUNT".
+                    Dim result As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("Delete From {0} Where Id={1}; Select @@ROWCOUNT", Me.m_Table, Id),
                                                                                 Me.ConnectionString, 0))
                     Return result
                 End If
