@@ -181,7 +181,7 @@ Public Class CLS_ReciboDAL
                 Else
                     ' A blank value gives IdOperation 0; DBNull also lands here, because
                     ' DBNull.ToString returns an empty string.
-                    .IdOperation = CType(row(FieldName.IdOperation).SatelliteId, Integer)
+                    .IdOperation = CType(row(FieldName.IdOperation), Integer)
                 End If
 
                 If Not IsDBNull(row(FieldName.ImporteExento)) Then
@@ -526,7 +526,7 @@ Public Class CLS_ReciboDAL
             _strSql &= String.Format("m.UUID_Canc, '0' as Total_TP, '0' as Total_TE ", "m.*")
             _strSql &= String.Format("from (", "m.*")
             _strSql &= String.Format("select {0}.*, {1}.UUID_Canc from {0} inner join {1} on {0}.CLaveNomina = {1}.ClaveNomina) as m ", _headerGmaestraSAT, _headerRecibos, "m.*")
-            _strSql &= String.Format("inner join gMaestraSAT as g on m.ClaveNomina=g.ClaveNomina and m.UUID=g.UUID {0} where year(fechaemision)={1} and month(fechaemision)= '{2}'", whereCancel, Anio, Replace(Mes, "'", "''"))
+            _strSql &= String.Format("inner join gMaestraSAT as g on m.ClaveNomina=g.ClaveNomina and m.UUID=g.UUID {0} where year(g.fechaemision)={1} and month(g.fechaemision)= '{2}'", whereCancel, Anio, Replace(Mes, "'", "''"))
 
             CLS_FileAccess.WriteTextFile("RecibosNominasSAT.sql", _strSql)
             Dim _sqlDt = SqlHelper.ExecuteDatatable(_strSql, ConnectionString, 900)
