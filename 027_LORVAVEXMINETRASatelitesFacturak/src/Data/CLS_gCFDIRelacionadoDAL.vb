@@ -115,7 +115,7 @@ Namespace Data
             Try
                 Dim ht As String = Me.getHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(ht) Then
-                    Dim result As Integer = SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} WHERE [OperacionId] = {1}", ht, Id), ConnectionString, 0)
+                    Dim result As Integer = SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} WHERE [OperacionId] = {1}; SELECT @@ROWCOUNT", ht, Id), ConnectionString, 0)
                     Return result
                 End If
             Catch ex As Exception
