@@ -23,9 +23,9 @@ Partial Public Class CLS_gMaestraDAL
         If Not gMaestraInfo Is Nothing Then
             With gMaestraInfo
                 ListadeInserts = New List(Of CLS_FieldValues)
-                ' Unlike the other dates, FechaTimbrado is always sent on insert, even when it is
-                ' still Date's default value (year 1).
-                ListadeInserts.Add(New CLS_FieldValues(CoreFoundation.My.Resources.gMaestraTableResources.FechaTimbrado, CStr(.FechaTimbrado), ModEnums.FieldType.Date))
+                ' As on update, FechaTimbrado is sent on insert only when it is later than
+                ' 1901-01-01, so Date's default value (year 1) is left out.
+                If .FechaTimbrado > New Date(1901, 1, 1) Then ListadeInserts.Add(New CLS_FieldValues(CoreFoundation.My.Resources.gMaestraTableResources.FechaTimbrado, CStr(.FechaTimbrado), ModEnums.FieldType.Date))
                 ListadeInserts.Add(New CLS_FieldValues(CoreFoundation.My.Resources.gMaestraTableResources.Folio, .Folio, ModEnums.FieldType.String))
                 ' Numbers and dates are turned into text with CStr, which follows the current
                 ' culture. Under a comma-decimal culture, 1234.5 becomes "1234,5", so the data
