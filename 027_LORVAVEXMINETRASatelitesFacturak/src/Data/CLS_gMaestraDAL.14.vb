@@ -168,8 +168,8 @@ Namespace Data
 
         ''' <summary>
         ''' Clears the accounting-entry mark by setting PolizaGenerada to an empty string on each
-        ''' listed record. It returns True once the statement runs; the number of rows changed is
-        ''' not checked.
+        ''' listed record. It returns True when the header table exists, running no statement if
+        ''' no id parses; the number of rows changed is not checked.
         ''' </summary>
         Public Overridable Function DesmarcarPoliza(Ids As List(Of String)) As Boolean
             Dim lngId As Long
@@ -180,7 +180,9 @@ Namespace Data
             Dim BookName As String = New CLS_MAESTRA().GetHeaderTableName("AdminXML")
             If Not String.IsNullOrEmpty(BookName) Then
                 ' This uses Me.ConnectionString, not the hi field that the Update methods use.
-                SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} Set PolizaGenerada = '' WHERE ID IN ({1})", BookName, sRes), Me.ConnectionString)
+                If Not String.IsNullOrEmpty(sRes) Then
+                    SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} Set PolizaGenerada = '' WHERE ID IN ({1})", BookName, sRes), Me.ConnectionString)
+                End If
                 Return True
             Else
                 ' Raised when the AdminXML book has no header table, so the caller can tell that
