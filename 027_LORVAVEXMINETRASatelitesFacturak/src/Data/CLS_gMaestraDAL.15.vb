@@ -71,7 +71,6 @@ Namespace Data
 
 
                     SqlHelper.ExecuteNonQuery(Query, ConnectionString)
-                    SqlHelper.ExecuteNonQuery(Query, ConnectionString)
 
                     ' Existing NULLs become empty strings, so filters that compare gRFCEmisor with
                     ' '' also match older rows. This has to run after the column exists.
