@@ -497,14 +497,16 @@ Partial Public Class CLS_gMaestraDAL
                     Next
                 Next
             End If
-            ' The invoice counters move on only after every child row was added, so the next call
-            ' starts a new invoice. If an exception is raised earlier, these two stay unchanged.
+            ' The invoice counters move on after every child row was added, so the next call
+            ' starts a new invoice. If an exception is raised earlier, the Catch advances these two.
             ' Rows already added to the books, and any child counters already advanced, keep their
             ' changes.
             IdMaestra += 1
             IdComprobante += 1
             Return ""
         Catch ex As Exception
+            IdMaestra += 1
+            IdComprobante += 1
             ' Only the message is returned, so the exception type and stack trace do not reach the
             ' caller.
             Return ex.Message
