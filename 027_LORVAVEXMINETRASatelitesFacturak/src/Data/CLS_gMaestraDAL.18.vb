@@ -126,10 +126,10 @@ Namespace Data
                 Next
 
                 For Each row As DataRow In BooksList.Find(Function(d) d.Book = "bpa_MercanciaDescripcionEspecifica").DataContent.Rows
-                    ' Both columns are read before iPago_eFacIdRef is overwritten on the next
-                    ' line. Swapping these two lines would change the value used for
+                    ' Each column is shifted from its own loaded value, so the order of these
+                    ' two lines does not change the value used for
                     ' iIR_eFacIdRef.
-                    row("iIR_eFacIdRef") = IdMercanciaDescripcionEspecifica + System.Convert.ToInt32(row.Item("iPago_eFacIdRef").ToString())
+                    row("iIR_eFacIdRef") = IdMercanciaDescripcionEspecifica + System.Convert.ToInt32(row.Item("iIR_eFacIdRef").ToString())
                     row("iPago_eFacIdRef") = IdComercioExteriorMercancia + System.Convert.ToInt32(row.Item("iPago_eFacIdRef").ToString())
                 Next
 
