@@ -32,7 +32,7 @@ Partial Public Class CLS_gMaestraDAL
             Case Else
                 TableResp = BookName
         End Select
-        Dim blkR As New SqlBulkCopy(ConnectionString)
+        Using blkR As New SqlBulkCopy(ConnectionString)
         blkR.DestinationTableName = TableResp
         ' Rows are sent 300 at a time, and each copy may run for up to 9999 seconds.
         blkR.BatchSize = 300
@@ -41,6 +41,7 @@ Partial Public Class CLS_gMaestraDAL
         ' column order must follow the destination table.
         blkR.WriteToServer(dt)
         blkR.Close()
+        End Using
     End Sub
 
     Public Sub UpdbloqG(ByVal BookName As String, tipo As String)
@@ -57,20 +58,19 @@ Partial Public Class CLS_gMaestraDAL
                 TableResp = BookName
         End Select
         Dim query As String = String.Empty
-        query = "UPDATE " + TableResp + ",saeit_Bloq_pro SET " + BookName + ".Id_Proc_Log = saeit_Bloq_pro.Id_Proc_Log WHERE Bloque_Asig = saeit_Bloq_pro.Id_Bloq Limit 1;"
+        query = "UPDATE " + TableResp + " SET Id_Proc_Log = saeit_Bloq_pro.Id_Proc_Log FROM " + TableResp + ",saeit_Bloq_pro WHERE Bloque_Asig = saeit_Bloq_pro.Id_Bloq;"
         ' Only the invoice table also gets its status copied from the block, with " (TOTAL)"
         ' appended.
         If BookName = CONSTANTES.COMPROBANTE_TABLE Then
-            query += "UPDATE " + TableResp + " SET Estatus_Factura = saeit_Bloq_pro.Estatus_Bloque + ' (TOTAL)' WHERE Bloque_Asig = saeit_Bloq_pro.Id_Bloq Limit 1;"
+            query += "UPDATE " + TableResp + " SET Estatus_Factura = CONCAT(saeit_Bloq_pro.Estatus_Bloque, ' (TOTAL)') FROM " + TableResp + ",saeit_Bloq_pro WHERE Bloque_Asig = saeit_Bloq_pro.Id_Bloq;"
         End If
         ' Both statements go to the server as one batch, separated by semicolons.
         SqlHelper.ExecuteScalar(query, ConnectionString, 999)
     End Sub
 
     Public Function GetFolioG(ByVal BookName As String, numdoc As Integer) As Integer
-        ' max(Fecha) is taken over the whole table, not per company, so a company with no row on
-        ' the latest date finds no match.
-        Dim FolioExec As Integer = SqlHelper.ExecuteScalar("SELECT Folio_Prox FROM " + BookName + " WHERE IdEmpresas=" + numdoc.ToString() + " AND Fecha in(SELECT max(Fecha) FROM " + BookName + ")", ConnectionString, 999)
+        ' max(Fecha) is taken per company, so each company reads the row of its own latest date.
+        Dim FolioExec As Integer = SqlHelper.ExecuteScalar("SELECT Folio_Prox FROM " + BookName + " WHERE IdEmpresas=" + numdoc.ToString() + " AND Fecha in(SELECT max(Fecha) FROM " + BookName + " WHERE IdEmpresas=" + numdoc.ToString() + ")", ConnectionString, 999)
         Return FolioExec
     End Function
 
