@@ -27,8 +27,8 @@ Partial Public Class CLS_gMaestraDAL
         ' These are declared As Object, so every member access below is late-bound. A misspelled
         ' property still compiles and only fails at run time with a MissingMemberException, which
         ' needs Option Strict Off in this file.
-        Dim Emisor As Object = New CLS_Emisor
-        Dim Receptor As Object = New CLS_Receptor
+        Dim Emisor As Object = New EntityObjects.Complementos.CLS_Emisor
+        Dim Receptor As Object = New EntityObjects.Complementos.CLS_Receptor
         Dim Destinatario As Object = New CLS_Destinatario
         Dim Propietario As Object = New CLS_Propietario
         ' Only one instance exists for the whole call. It is created before the loop, so every
@@ -98,6 +98,7 @@ Partial Public Class CLS_gMaestraDAL
                                     Emisor.Curp = Atributo.Value
                             End Select
                         Next
+                        DatosComercioExterior.Emisor = Emisor
 
                         ' The address is looked for only among direct children of the party
                         ' element.
@@ -127,10 +128,10 @@ Partial Public Class CLS_gMaestraDAL
                                         Case "codigopostal"
                                             Emisor.Domicilio.CodigoPostal = Atributos.Value
                                     End Select
-                                    ' The issuer is attached to the result only here, inside the
-                                    ' address attribute loop. Without a Domicilio child carrying
-                                    ' at least one attribute, the Curp read above never reaches
-                                    ' the result.
+                                    ' The issuer is attached again here, inside the address
+                                    ' attribute loop. It is already attached after its own
+                                    ' attributes, so the Curp reaches the result even without a
+                                    ' Domicilio child.
                                     If Emisor IsNot Nothing Then DatosComercioExterior.Emisor = Emisor
                                 Next
                             End If
@@ -158,9 +159,10 @@ Partial Public Class CLS_gMaestraDAL
                                 Case "curp"
                                     Receptor.Curp = Atributo.Value
                                 Case "numregidtrib"
-                                    Receptor.NumeroRegistroIdentidadTributaria = Atributo.Value
+                                    Receptor.NumRegIdTrib = Atributo.Value
                             End Select
                         Next
+                        DatosComercioExterior.Receptor = Receptor
 
                         For Each ChildNode2 As Xml.XmlNode In ChildNode.ChildNodes
                             If ChildNode2.Name = "cce11:Domicilio" Then
@@ -188,8 +190,8 @@ Partial Public Class CLS_gMaestraDAL
                                         Case "codigopostal"
                                             Receptor.Domicilio.CodigoPostal = Atributos.Value
                                     End Select
-                                    ' As with the issuer, the receiver is attached only once its
-                                    ' Domicilio has at least one attribute.
+                                    ' As with the issuer, the receiver is attached again here; it
+                                    ' is already attached after its own attributes.
                                     If Receptor IsNot Nothing Then DatosComercioExterior.Receptor = Receptor
                                 Next
                             End If
