@@ -52,6 +52,7 @@ Partial Public Class CLS_gMaestraDAL
                     cmd.Parameters.AddWithValue(nombreParametro, valorUUID)
                     i += 1
                 Next
+                If i = 0 Then sbIn.Append("NULL")
                 cmd.CommandText = $"SELECT UUID FROM {sqlHeaderName} WHERE UUID in ({sbIn})"
                 Dim dt As New DataTable()
                 ' Fill opens and closes the connection itself, so no explicit Open is needed.
@@ -84,11 +85,11 @@ Partial Public Class CLS_gMaestraDAL
         Dim StrSqlTableNameMaestra As String = objMaestraDAL.GetHeaderTableName(NOMBRE_LIBRO_GF_FACTURAS_GENERADAS)
         If Not String.IsNullOrEmpty(StrSqlTableNameMaestra) Then
 
-            ' Values are formatted into the SQL text. FechaCambioEstatus gets the text "Cancelado"
-            ' or "Vigente", the two flags become 1 or 0, and ID is inserted as is. Single quotes
+            ' Values are formatted into the SQL text. FechaCambioEstatus gets the server time from
+            ' GETDATE(), the two flags become 1 or 0, and ID is inserted as is. Single quotes
             ' in Informacion are doubled so the value stays inside its literal; for example, it's
             ' becomes it''s.
-            SqlHelper.ExecuteNonQuery(String.Format("Update {0} set FechaCambioEstatus = '{1}', Cancelado = {2}, Informacion = '{3}', IsValid = {4} where ID = {5}",
+            SqlHelper.ExecuteNonQuery(String.Format("Update {0} set FechaCambioEstatus = GETDATE(), Cancelado = {2}, Informacion = '{3}', IsValid = {4} where ID = {5}",
                                                     StrSqlTableNameMaestra,
                                                     If(gMaestraInfo.Cancelado, "Cancelado", "Vigente"),
                                                     If(gMaestraInfo.Cancelado, 1, 0),
@@ -240,7 +241,7 @@ Partial Public Class CLS_gMaestraDAL
                 ' be a bare table name with no schema or brackets. Placeholders {1} to {39} map
                 ' one-to-one to the arguments that follow; a missing argument throws
                 ' FormatException while the text is built.
-                .AppendLine(String.Format("ON [dbo].[{0}] ([{1}], [{2}], [{3}], [{4}], [{5}], [{6}], [{7}], [{8}], [{9}], [{10}], [{11}], [{12}], [{13}], [{14}], [{15}], [{16}], [{17}], [{18}], [{19}], [{20}], [{21}], [{22}], [{23}], [{24}], [{25}], [{26}], [{27}], [{28}], [{29}], [{30}], [{31}], [{32}], [{33}], [{34}], [{35}], [{36}], [{37}], [{38}], [{39}])",
+                .AppendLine(String.Format("ON [dbo].[{0}] ([{1}], [{2}], [{3}], [{4}], [{5}], [{6}], [{7}], [{8}], [{9}], [{10}], [{11}], [{12}], [{13}], [{14}], [{15}], [{16}], [{17}], [{18}], [{19}], [{20}], [{21}], [{22}], [{23}], [{24}], [{25}], [{26}], [{27}], [{28}], [{29}], [{30}], [{31}], [{32}]) INCLUDE ([{33}], [{34}], [{35}], [{36}], [{37}], [{38}], [{39}])",
                                           hg, Me.FieldName.Mes, Me.FieldName.Origen, Me.FieldName.Año, Me.FieldName.ID, Me.FieldName.TipoComprobante, Me.FieldName.Folio, Me.FieldName.RazonSocialEmisor, Me.FieldName.RazonSocialReceptor, Me.FieldName.RFCEmisor, Me.FieldName.RFCReceptor, Me.FieldName.Serie, Me.FieldName.uuid, Me.FieldName.Moneda, Me.FieldName.Informacion, Me.FieldName.ClaveNomina, Me.FieldName.TipoNomina, Me.FieldName.PeriodicidadPago, Me.FieldName.AcuseCancelado, Me.FieldName.VersionCFDI,
                                           Me.FieldName.FormaDePago, Me.FieldName.MetodoDePago, Me.FieldName.FechaTimbrado, Me.FieldName.FechaPago, Me.FieldName.FechaGeneracionPoliza, Me.FieldName.FechaFacturacion, Me.FieldName.PolizaGenerada, Me.FieldName.AgrupacionId, Me.FieldName.IdPDF, Me.FieldName.Iva, Me.FieldName.Subtotal, Me.FieldName.Total, Me.FieldName.Cancelado, Me.FieldName.TipoDeCambio, Me.FieldName.IsValid, Me.FieldName.CanceladoContabilizado, Me.FieldName.Descuento, Me.FieldName.ISHPorcentaje, Me.FieldName.ISHImporte, Me.FieldName.MontoPago))
                 strQuery = .ToString
@@ -276,7 +277,7 @@ Partial Public Class CLS_gMaestraDAL
                 .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_ComprobantesConPago_{0}]", hg))
                 ' Placeholders {1} to {33} must stay in step with the 33 column arguments. Adding
                 ' a column means adding both a placeholder and an argument.
-                .AppendLine(String.Format("ON [dbo].[{0}] ([{1}], [{2}], [{3}], [{4}], [{5}], [{6}], [{7}], [{8}], [{9}], [{10}], [{11}], [{12}], [{13}], [{14}], [{15}], [{16}], [{17}], [{18}], [{19}], [{20}], [{21}], [{22}], [{23}], [{24}], [{25}], [{26}], [{27}], [{28}], [{29}], [{30}], [{31}], [{32}], [{33}])",
+                .AppendLine(String.Format("ON [dbo].[{0}] ([{1}], [{2}], [{3}], [{4}], [{5}], [{6}], [{7}], [{8}], [{9}], [{10}], [{11}], [{12}], [{13}], [{14}], [{15}], [{16}], [{17}], [{18}], [{19}], [{20}], [{21}], [{22}], [{23}], [{24}], [{25}], [{26}], [{27}], [{28}], [{29}], [{30}], [{31}], [{32}]) INCLUDE ([{33}])",
                                           hg, Me.FieldName.Origen, Me.FieldName.Mes, Me.FieldName.Año, Me.FieldName.ID, Me.FieldName.TipoComprobante, Me.FieldName.Folio, Me.FieldName.RazonSocialEmisor, Me.FieldName.RazonSocialReceptor, Me.FieldName.RFCEmisor, Me.FieldName.RFCReceptor, Me.FieldName.Serie, Me.FieldName.uuid, Me.FieldName.Moneda, Me.FieldName.ClaveNomina, Me.FieldName.TipoNomina, Me.FieldName.PeriodicidadPago, Me.FieldName.VersionCFDI,
                                           Me.FieldName.FormaDePago, Me.FieldName.MetodoDePago, Me.FieldName.FechaTimbrado, Me.FieldName.FechaPago, Me.FieldName.FechaFacturacion, Me.FieldName.AgrupacionId, Me.FieldName.IdPDF, Me.FieldName.Iva, Me.FieldName.Subtotal, Me.FieldName.Total, Me.FieldName.Cancelado, Me.FieldName.TipoDeCambio, Me.FieldName.IsValid, Me.FieldName.Descuento, Me.FieldName.ISHPorcentaje, Me.FieldName.ISHImporte))
                 strQuery = .ToString
