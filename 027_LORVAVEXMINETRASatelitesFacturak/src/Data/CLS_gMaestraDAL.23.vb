@@ -75,6 +75,14 @@ Namespace Data
                 ' BETWEEN includes both ends. If the stored date carries a time, a @FechaFin at
                 ' midnight leaves out later entries on that day.
                 sb.AppendLine(String.Format("    and {1}.{0} between @FechaIni and @FechaFin", FieldsMaestra.FechaFacturacion, objHeaderName))
+                sb.AppendLine(String.Format("union all"))
+                sb.AppendLine(String.Format("select "))
+                sb.AppendLine(String.Format("    idgMaestra"))
+                sb.AppendLine(String.Format("    ,Folio = fol_comprobante"))
+                sb.AppendLine(String.Format("    ,Serie = ser_comprobante"))
+                sb.AppendLine(String.Format("    ,Cliente = nom_clienteReceptor"))
+                sb.AppendLine(String.Format("    ,[UUID] = uid_timbreFiscal"))
+                sb.AppendLine(String.Format("    ,Fecha = fec_comprobante"))
                 sb.AppendLine(String.Format("    ,Estatus = sta_comprobante"))
                 sb.AppendLine(String.Format("    ,RFC = {0}", FieldsMaestra.RFCReceptor))
                 sb.AppendLine(String.Format("    ,Nombre = {0}", FieldsMaestra.RazonSocialReceptor))
@@ -110,6 +118,7 @@ Namespace Data
                 sb.AppendLine(String.Format("group by"))
                 sb.AppendLine(String.Format("    idgMaestra, fol_comprobante, ser_comprobante, nom_clienteReceptor"))
                 sb.AppendLine(String.Format("    ,uid_timbreFiscal, fec_comprobante, sta_comprobante"))
+                sb.AppendLine(String.Format("    ,{0}, {1}, {2}, {3}, IvaRet, {4}, Isr, {5}, IEPS", FieldsMaestra.RFCReceptor, FieldsMaestra.RazonSocialReceptor, FieldsMaestra.TipoDeCambio, FieldsComprobante.Iva, FieldsComprobante.Subtotal, FieldsComprobante.Total))
                 sb.AppendLine(String.Format("having count(*) > 0"))
                 ' Rows are sorted by date, then series, then folio, so folios within a series
                 ' appear in order for each day.
@@ -184,6 +193,14 @@ Namespace Data
                 sb.AppendLine(String.Format("    and {0} = @Tipo", FieldsMaestra.TipoComprobante))
                 sb.AppendLine(String.Format("    and {0} = 0", FieldsMaestra.Cancelado))
                 sb.AppendLine(String.Format("    and {0} between @FechaIni and @FechaFin", FieldsMaestra.FechaFacturacion, objHeaderName))
+                sb.AppendLine(String.Format("union all"))
+                sb.AppendLine(String.Format("select "))
+                sb.AppendLine(String.Format("    idgMaestra"))
+                sb.AppendLine(String.Format("    ,Folio = fol_comprobante"))
+                sb.AppendLine(String.Format("    ,Serie = ser_comprobante"))
+                sb.AppendLine(String.Format("    ,Cliente = nom_clienteReceptor"))
+                sb.AppendLine(String.Format("    ,[UUID] = uid_timbreFiscal"))
+                sb.AppendLine(String.Format("    ,Fecha = fec_comprobante"))
                 sb.AppendLine(String.Format("    ,Estatus = sta_comprobante"))
                 sb.AppendLine(String.Format("    ,RFC = {0}", FieldsMaestra.RFCEmisor))
                 sb.AppendLine(String.Format("    ,Nombre = {0}", FieldsMaestra.RazonSocialEmisor))
@@ -210,6 +227,7 @@ Namespace Data
                 sb.AppendLine(String.Format("    and {0} between @FechaIni and @FechaFin", FieldsMaestra.FechaFacturacion, objHeaderName))
                 sb.AppendLine(String.Format("group by idgMaestra, fol_comprobante, ser_comprobante, nom_clienteEmisor"))
                 sb.AppendLine(String.Format("    ,fec_comprobante, sta_comprobante, uid_timbreFiscal"))
+                sb.AppendLine(String.Format("    ,nom_clienteReceptor, {0}, {1}, {2}, {3}, IvaRet, {4}, Isr, {5}, IEPS", FieldsMaestra.RFCEmisor, FieldsMaestra.RazonSocialEmisor, FieldsMaestra.TipoDeCambio, FieldsComprobante.Iva, FieldsComprobante.Subtotal, FieldsComprobante.Total))
                 sb.AppendLine(String.Format("order by"))
                 sb.AppendLine(String.Format("    fec_comprobante"))
                 sb.AppendLine(String.Format("    ,ser_comprobante"))
@@ -280,7 +298,7 @@ Namespace Data
                 sb.AppendLine(String.Format("    ,prc_unitr_prodserv * isnull({0}, 1) as prc_unitr_mn", FieldsMaestra.TipoDeCambio))
                 ' Header rows are matched to products through the issuer RFC, not through an
                 ' invoice id.
-                sb.AppendLine(String.Format("from @prodserv inner join pr00 on pr00.cod_prodserv = @prodserv.delm inner join {0} on {0}.{1} = pr00.rfc_emisor", objHeaderName, FieldsMaestra.RFCEmisor))
+                sb.AppendLine(String.Format("from @prodserv inner join pr00 on pr00.cod_prodserv = [@prodserv].delm inner join {0} on {0}.{1} = pr00.rfc_emisor", objHeaderName, FieldsMaestra.RFCEmisor))
                 sb.AppendLine(String.Format("where {0} = @Origen and {1} = @Tipo", FieldsMaestra.Origen, FieldsMaestra.TipoComprobante))
                 ' Both bounds are inclusive, the same as BETWEEN.
                 sb.AppendLine(String.Format("    and {0} >= @FechaIni and {0} <= @FechaFin", FieldsMaestra.FechaFacturacion))
@@ -296,9 +314,13 @@ Namespace Data
                 ' UNION ALL keeps duplicate rows between the two halves, so a row that matches
                 ' both halves is returned twice.
                 sb.AppendLine(String.Format("union all"))
+                sb.AppendLine(String.Format("select delm"))
+                sb.AppendLine(String.Format("    ,nom_prodserv"))
+                sb.AppendLine(String.Format("    ,cantidad = can_fisic_prodserv"))
+                sb.AppendLine(String.Format("    ,prc_unitr_servcprofe"))
                 sb.AppendLine(String.Format("    ,{0}", FieldsMaestra.RFCEmisor))
                 sb.AppendLine(String.Format("    ,prc_unitr_servcprofe * isnull({0}, 1) as prc_unitr_mn", FieldsMaestra.TipoDeCambio))
-                sb.AppendLine(String.Format("from @prodserv inner join pr00 on pr00.cod_prodserv = @prodserv.delm inner join {0} on {0}.{1} = pr00.rfc_emisor", objHeaderName, FieldsMaestra.RFCEmisor))
+                sb.AppendLine(String.Format("from @prodserv inner join pr00 on pr00.cod_prodserv = [@prodserv].delm inner join {0} on {0}.{1} = pr00.rfc_emisor", objHeaderName, FieldsMaestra.RFCEmisor))
                 sb.AppendLine(String.Format("where {0} = @Origen and {1} <> @Tipo", FieldsMaestra.Origen, FieldsMaestra.TipoComprobante))
                 sb.AppendLine(String.Format("    and {0} >= @FechaIni and {0} <= @FechaFin", FieldsMaestra.FechaFacturacion))
                 sb.AppendLine(String.Format("    and isnull(cancelado, 0) = 0"))
@@ -369,11 +391,11 @@ Namespace Data
                 ' Codes '1' and '2' map to national and foreign currency. Any other value has no
                 ' ELSE branch, so tipo comes out null.
                 sb.AppendLine(String.Format("select cod_model_prodserv, tipo = case when mode_idnco = '1' then 'Moneda Nacional' when mode_idnco = '2' then 'Moneda Extranjera' end"))
-                sb.AppendLine(String.Format("from {0} inner join @renglones on ter_prodserv_reno = @renglones.reglones", objHeaderName))
-                sb.AppendLine(String.Format("    inner join @tabla on @tabla.idg_detalle = ter_prodserv_reno"))
+                sb.AppendLine(String.Format("from {0} inner join @renglones on ter_prodserv_reno = [@renglones].reglones", objHeaderName))
+                sb.AppendLine(String.Format("    inner join @tabla on [@tabla].idg_detalle = ter_prodserv_reno"))
                 sb.AppendLine(String.Format("where {0} = @Origen and {1} = @Tipo and {2} = 0", FieldsMaestra.Origen, FieldsMaestra.TipoComprobante, FieldsMaestra.Cancelado))
-                ' This result set filters only by the lower date bound.
-                sb.AppendLine(String.Format("    and {0} >= @FechaIni", FieldsMaestra.FechaFacturacion))
+                ' This result set filters by both date bounds.
+                sb.AppendLine(String.Format("    and {0} >= @FechaIni and {0} <= @FechaFin", FieldsMaestra.FechaFacturacion))
                 ' The delete runs before the next insert, so it removes null-quantity rows only
                 ' from the first load. Rows added on the next line keep their null quantities.
                 sb.AppendLine(String.Format("delete from @tabla where can_fisic_docto is null"))
@@ -382,11 +404,11 @@ Namespace Data
                 ' Non-numeric text raises a conversion error.
                 sb.AppendLine(String.Format("insert into @tabla select idg_detalle, ident_impt_docto_ae, valr_unitr_docto_ae * isnull({0}, 1), can_fisic_docto, nom_reno_docto from {1}", FieldsMaestra.TipoDeCambio, objHeaderName))
                 sb.AppendLine(String.Format("select cod_model_prodserv, tipo = case when mode_idnco = '1' then 'Moneda Nacional' when mode_idnco = '2' then 'Moneda Extranjera' end"))
-                sb.AppendLine(String.Format("from {0} inner join @renglones on ter_prodserv_reno = @renglones.reglones", objHeaderName))
-                sb.AppendLine(String.Format("    inner join @tabla on @tabla.idg_detalle = ter_prodserv_reno"))
+                sb.AppendLine(String.Format("from {0} inner join @renglones on ter_prodserv_reno = [@renglones].reglones", objHeaderName))
+                sb.AppendLine(String.Format("    inner join @tabla on [@tabla].idg_detalle = ter_prodserv_reno"))
                 sb.AppendLine(String.Format("where {0} = @Origen and {1} <> @Tipo and {2} = 0", FieldsMaestra.Origen, FieldsMaestra.TipoComprobante, FieldsMaestra.Cancelado))
-                ' This result set filters only by the upper date bound.
-                sb.AppendLine(String.Format("    and {0} <= @FechaFin", FieldsMaestra.FechaFacturacion))
+                ' This result set filters by both date bounds.
+                sb.AppendLine(String.Format("    and {0} >= @FechaIni and {0} <= @FechaFin", FieldsMaestra.FechaFacturacion))
                 sb.AppendLine(String.Format("select * from @renglones"))
                 sb.AppendLine(String.Format("select nm_impue, tip_factr, ta_impue from tb00"))
                 sb.AppendLine(String.Format("union"))
