@@ -188,6 +188,7 @@ Namespace Data
             Dim adapterSQLServer As SqlDataAdapter
             Dim Conexion_SqlServer As SqlConnection
             Dim command_oracle As OracleCommand
+            Dim connection As OracleConnection = Nothing
             Dim FungiomTipoDocAnticipos As Integer = 0
             ' The table name is interpolated into TRUNCATE, DBCC, DELETE and SELECT text, so a
             ' missing table is rejected here before anything is emptied.
@@ -232,7 +233,7 @@ Namespace Data
                 adapterSQLServer.Fill(dataSetDestino, TablaActiva)
 
                 '==================CONECCION ORACLE================
-                Dim connection As New OracleConnection($"data source={m_Servidor}.oracle-host.example:{m_puerto}/{m_database};user id={m_usuario};password={m_password}")
+                connection = New OracleConnection($"data source={m_Servidor}.oracle-host.example:{m_puerto}/{m_database};user id={m_usuario};password={m_password}")
                 ' Failures in this method are reported as returned exception text, not thrown. An
                 ' empty string means success.
                 Try
@@ -292,15 +293,16 @@ Namespace Data
                 ' With no matching rows the staging table stays empty, and this text is returned
                 ' in place of the empty success string.
                 If (rowsProveedores.Length = 0) Then
-
+                    connection.Close()
+                    Conexion_SqlServer.Close()
                     Return "Conexion realizada"
                 End If
                 For Each rowOrigen In rowsProveedores
-                    ' Any exception while copying one row drops only that row, and the loop
-                    ' continues.
+                    ' Any exception while copying one row stops the import and is handled
+                    ' by the outer Catch.
                     Try
                         ' Rows without a folio are skipped.
-                        If String.IsNullOrEmpty(rowOrigen.Item("NUMFOL")) Then
+                        If IsDBNull(rowOrigen.Item("NUMFOL")) OrElse String.IsNullOrEmpty(rowOrigen.Item("NUMFOL")) Then
 
                             Continue For
 
@@ -335,6 +337,7 @@ Namespace Data
                         rowDestino.Item("Folio_cancelado") = FungiomTipoDocAnticipos
                         dataSetDestino.Tables(TablaActiva).Rows.Add(rowDestino)
                     Catch ex As Exception
+                        Throw
                     End Try
                 Next
                 ' All staged inserts go in one transaction. On failure they are rolled back, the
@@ -395,6 +398,8 @@ Namespace Data
                 Return String.Empty
             Catch ex As Exception
                 'borrar los datos guardados en la tabla de paso
+                If connection IsNot Nothing Then connection.Close()
+                If Conexion_SqlServer IsNot Nothing Then Conexion_SqlServer.Close()
                 SqlHelper.ExecuteNonQuery(sbEliminarDatos_Temporal.ToString(), ConnectionString)
                 Return ex.Message
 
