@@ -10,8 +10,8 @@ Partial Public Class CLS_gMaestraDAL
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
 
         ' This Try covers the table and book lookups as well as the text building. A failed
-        ' lookup, including a Nothing result from GetBook, ends in the message box below and a
-        ' Nothing return instead of an exception reaching the caller.
+        ' lookup, including a Nothing result from GetBook, ends in the message box below, after
+        ' which the exception is rethrown to the caller.
         Try
 
             Dim SentenciaSQL As String
@@ -1032,7 +1032,7 @@ Partial Public Class CLS_gMaestraDAL
             SentenciaSQL &= ""
 
             ' The save has its own Try so that a failed write is only reported. The text built so
-            ' far is still returned. Only failures before this point produce Nothing.
+            ' far is still returned. Only failures before this point reach the outer Catch.
             Try
                 CLS_FileAccess.WriteTextFile("", SentenciaSQL.ToString())
             Catch ex As Exception
@@ -1046,10 +1046,10 @@ Partial Public Class CLS_gMaestraDAL
             Return SentenciaSQL.ToString()
 
         Catch ex As Exception
-            ' After this dialog the function falls through to End Function and returns Nothing.
-            ' The exception is neither rethrown nor returned, so the caller learns of the failure
-            ' only from the Nothing result and the dialog shown to the user.
+            ' After this dialog the exception is rethrown, so the caller learns of the failure
+            ' and does not go on without the text.
             MessageBox.Show(ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Throw
         End Try
 
     End Function
