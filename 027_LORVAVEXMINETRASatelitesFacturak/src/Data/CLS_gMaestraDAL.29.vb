@@ -22,8 +22,8 @@ Partial Public Class CLS_gMaestraDAL
             ' Each CateQuery value ends every field with 'Ы'. For example, fields A and B become
             ' 'AЫBЫ'.
             s.AppendLine(String.Format("Select ''As [TipoComprobante],concat({0},'Ы',{1},'Ы') as [CateQuery]", FieldMaestra.TipoComprobante, FieldMaestra.Origen))
-            s.AppendLine(String.Format("Union all Select {0} as [CateQuery] From (select Distinct({1})  From {2}) as TData", FieldMaestra.Origen, FieldMaestra.RFCEmisor))
-            s.AppendLine(String.Format("Union all Select {0} as [CateQuery] From (select Distinct({1})  From {2}) as TData ", FieldMaestra.RFCReceptor))
+            s.AppendLine(String.Format("Union all Select {0} as [CateQuery] From (select Distinct({1})  From {2}) as TData", FieldMaestra.Origen, FieldMaestra.RFCEmisor, TableMaestra))
+            s.AppendLine(String.Format("Union all Select {0} as [CateQuery] From (select Distinct({1})  From {2}) as TData ", FieldMaestra.Origen, FieldMaestra.RFCReceptor, TableMaestra))
 
             s.AppendLine("Select ''As [TipoComprobante],concat({0},'Ы',{1},'Ы') as [CateQuery]")
             s.AppendLine(String.Format("Union all Select concat({0},'Ы',{1},'Ы') as [CateQuery] From (select Distinct({1}) From {2}) as TData", FieldMaestra.Origen, FieldMaestra.RazonSocialEmisor))
@@ -110,7 +110,7 @@ Partial Public Class CLS_gMaestraDAL
             s.AppendLine("Where len([Description]) >0 --and [Description] not in (select [Description] from {0})")
             s.AppendLine("INSERT INTO {0} Select '','Año'  {1},''1'' as [Mes] ,''Tipo de Doc'' as [NoDocumento]")
             s.AppendLine()
-            s.AppendLine(String.Format("Select '','Empresa',[Code],[Description]  {1},''1'' as [Mes] ,''Tipo de Doc'' as [NoDocumento] from {0}", TableName.gDocumento))
+            s.AppendLine(String.Format("Select '','Empresa',[Code],[Description]  {1},''1'' as [Mes] ,''Tipo de Doc'' as [NoDocumento] from {0}", TableName.gDocumento, ColumsDinamic))
             s.AppendLine(String.Format("UNION ALL Select '','SAT',[Code],[Description] from {0}", String.Format(TableName.gDocumento_Pro, TableName.gDocumento)))
             s.AppendLine()
             s.AppendLine("UPDATE {0} Set [Cancelado]=1 Where [Cancelado]=0")
@@ -140,9 +140,9 @@ Partial Public Class CLS_gMaestraDAL
             s.AppendLine("select tfac.[TipoComprobante] Column01,tempp.[Origen] Column02,")
             s.AppendLine("CASE WHEN TIPCAM.TipoDeCambio IS NULL then 1 ELSE [TipoDeCambio] End   TIPOCAMB")
             s.AppendLine(",count(tfac.RFCReceptor)CantFact")
-            ' This branch sums Total without multiplying by TIPOCAMB, while the Empresa branch
-            ' above multiplies by it. The two Sumact values are not scaled the same way.
-            s.AppendLine(",cast(SUM (tfac.[Total]) as Decimal (18,2))Sumact")
+            ' This branch multiplies the summed Total by TIPOCAMB, as the Empresa branch
+            ' above does. The two Sumact values are scaled the same way.
+            s.AppendLine(",cast(SUM (tfac.[Total])* CASE WHEN TIPCAM.TipoDeCambio IS NULL then 1 ELSE [TipoDeCambio] End as Decimal (18,2))Sumact")
             s.AppendLine(",tfac.[Mes] Mes,tfac.[TipoComprobante] NoDocumento")
             s.AppendLine(",'SAT' as [Tipo]")
             s.AppendLine(",tfac.[RFCReceptor] RFC")
@@ -216,7 +216,7 @@ Partial Public Class CLS_gMaestraDAL
             Complementos.AppendLine(String.Format("-->Fecha de Actualizacion"))
             Complementos.AppendLine(String.Format("Declare @Fecha date = (Select Cast (getdate() as date))"))
             Complementos.AppendLine(String.Format(""))
-            Complementos.AppendLine(String.Format("Select Max({0}) as [UUID],Max({1}) as [FechaEmision],Max({2})as [FechaTimbrado],'Inicio->' as [TIPO]", FieldsMaestra.ID, FieldsMaestra.uuid, FieldsMaestra.FechaFacturacion, FieldsMaestra.FechaTimbrado))
+            Complementos.AppendLine(String.Format("Select Max({1}) as [UUID],Max({2}) as [FechaEmision],Max({3})as [FechaTimbrado],'Inicio->' as [TIPO]", FieldsMaestra.ID, FieldsMaestra.uuid, FieldsMaestra.FechaFacturacion, FieldsMaestra.FechaTimbrado))
             Complementos.AppendLine(String.Format("into {0} From {1} as DOC    Where DOC.{2}='{3}'    And DOC.{4}='Pagos' and {5} ='0'", TableMaestra))
             Complementos.AppendLine(String.Format(""))
             Complementos.AppendLine(String.Format("--OPCION->Utilizando ID y Origen"))
