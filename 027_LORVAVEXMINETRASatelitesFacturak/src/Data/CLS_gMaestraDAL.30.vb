@@ -29,14 +29,14 @@ Partial Public Class CLS_gMaestraDAL
         popSQL.AppendLine("    SELECT     Toc.UUID,Toc.Version as VersionCFDi,Toc.TipoComprobante,Toc.ObjetoImpuesto,Toc.Serie,Toc.Folio, Toc.XmlFile,Toc.Estatus,Toc.EstatusRechazo,Toc.Enviado,Toc.Tools,Toc.Id_Proyecto,Toc.RFC_Empresa AS Rfc_Emisor,Toc.ReferenciaS,Toc.Conexion,Toc.PDF,Toc.XmlEstatusSat,Toc.Carga,Toc.IdFicha,toc.Fecha,toc.RFC_Proveedor, Toc.IdFacturas,toc.CodigoPostal ,Toc.Exportacion")
         popSQL.AppendLine(String.Format("       FROM {0} Toc", TablaActiva))
         If Origen = CLS_gMaestraInfo.TipoComprobanteFenreVik.INGRESO.ToString Or Origen = CLS_gMaestraInfo.TipoComprobanteFenreVik.EGRESO.ToString Then
-            popSQL.AppendLine(String.Format("    WHERE  Toc.enviado <> 1 or Toc.enviado is null  AND Toc.id_proyecto = {0}", RFC_Empresa))
+            popSQL.AppendLine(String.Format("    WHERE  (Toc.enviado <> 1 or Toc.enviado is null)  AND Toc.id_proyecto = {0}", RFC_Empresa))
         Else
             popSQL.AppendLine(String.Format("   WHERE  Toc.Id_Proyecto={0}", RFC_Empresa))
         End If
         popSQL.AppendLine(")")
         popSQL.AppendLine("")
         popSQL.AppendLine("SELECT")
-        popSQL.AppendLine("    Doc.UUID,Doc.Version as VersionCFDI,Doc.TipoComprobante,Doc.ObjetoImpuesto,Doc.Serie,Doc.Folio,Doc.XmlEstatusSat as Estatus,Doc.fecha as Emision ,Doc.Carga,Doc.RFC_Proveedor ,Doc.Rfc_Emisor as RFC_Empresa,doc.XmlFile,doc.Estatus,doc.EstatusRechazo,doc.Enviado,doc.Tools,doc.Id_Proyecto,doc.ReferenciaS,doc.Conexion,doc.PDF,doc.XmlEstatusSat,doc.IdFicha,doc.IdFacturas,doc.CodigoPostal,doc.Exportacion FROM Documentos_Final doc ")
+        popSQL.AppendLine("    Doc.UUID,Doc.VersionCFDi as VersionCFDI,Doc.TipoComprobante,Doc.ObjetoImpuesto,Doc.Serie,Doc.Folio,Doc.XmlEstatusSat as Estatus,Doc.fecha as Emision ,Doc.Carga,Doc.RFC_Proveedor ,Doc.Rfc_Emisor as RFC_Empresa,doc.XmlFile,doc.Estatus,doc.EstatusRechazo,doc.Enviado,doc.Tools,doc.Id_Proyecto,doc.ReferenciaS,doc.Conexion,doc.PDF,doc.XmlEstatusSat,doc.IdFicha,doc.IdFacturas,doc.CodigoPostal,doc.Exportacion FROM Documentos_Final doc ")
         If Origen = CLS_gMaestraInfo.TipoComprobanteFenreVik.INGRESO.ToString Then
             popSQL.AppendLine("")
         ElseIf Origen = CLS_gMaestraInfo.TipoComprobanteFenreVik.EGRESO.ToString Then
@@ -89,7 +89,7 @@ Partial Public Class CLS_gMaestraDAL
         Dim cmd As OracleCommand
         Dim oQuery = String.Format("SP_ConsultaProveedoresContpaq_{0}_{1}_{2}", TipoComprobante, [GLOBAL].gUsuario.Login, Now.Hour, Now.Minute)
         Try
-            Dim newconn As New OracleConnection(String.Format("{0}:thin:@{1}:{2}:{3}", m_protocolo, m_Servidor, m_puerto, m_Service_Name, m_usuario, m_password))
+            Dim newconn As New OracleConnection(String.Format("Data Source={1}:{2}/{3};User Id={4};Password={5}", m_protocolo, m_Servidor, m_puerto, m_Service_Name, m_usuario, m_password))
             newconn.Open()
             cmd = New OracleCommand
             cmd.Connection = newconn
@@ -109,6 +109,8 @@ Partial Public Class CLS_gMaestraDAL
             Catch ex As Exception
                 MessageBox.Show(ex.Message.ToString)
                 Return Nothing
+            Finally
+                newconn.Close()
             End Try
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString)
@@ -125,13 +127,13 @@ Partial Public Class CLS_gMaestraDAL
         popSQL.AppendLine("SELECT COUNT(1) PopDuplicados,UUID")
         popSQL.AppendLine(String.Format("FROM", TablaActiva))
         If Origen = CLS_gMaestraInfo.TipoComprobanteFenreVik.INGRESO.ToString Or Origen = CLS_gMaestraInfo.TipoComprobanteFenreVik.EGRESO.ToString Then
-            popSQL.AppendLine(String.Format("    WHERE  Toc.enviado <> 1 or Toc.enviado is null  AND Toc.id_proyecto = {0}", RFC_Empresa))
+            popSQL.AppendLine(String.Format("    WHERE  (Toc.enviado <> 1 or Toc.enviado is null)  AND Toc.id_proyecto = {0}", RFC_Empresa))
         Else
             popSQL.AppendLine(String.Format("   WHERE  Toc.Id_Proyecto={0}", RFC_Empresa))
         End If
         popSQL.AppendLine(")")
         popSQL.AppendLine("")
-        popSQL.AppendLine("SELECT SUM(PopDuplicados) FROM Documentos WHERE Documentos.PopDuplicados > 1 ")
+        popSQL.AppendLine("SELECT ISNULL(SUM(PopDuplicados), 0) FROM Documentos WHERE Documentos.PopDuplicados > 1 ")
         Return CInt(SqlHelper.ExecuteScalar(popSQL.ToString(), ConexionNueva))
 
     End Function
@@ -183,7 +185,7 @@ Partial Public Class CLS_gMaestraDAL
             ConnectionString = ConexionStringNuevo
         End If
         fqMaestra = (New CLS_MAESTRA With {.ConnectionString = ConnectionString}).GetHeaderTableName(CLS_gMaestraInfo.FechasBuscar.Emision.ToString())
-        Dim newconn As New OracleConnection(String.Format("{0}:thin:@{1}:{2}:{3}", m_protocolo, m_Servidor, m_puerto, m_Service_Name, m_usuario, m_password))
+        Dim newconn As New OracleConnection(String.Format("Data Source={1}:{2}/{3};User Id={4};Password={5}", m_protocolo, m_Servidor, m_puerto, m_Service_Name, m_usuario, m_password))
         Try
             newconn.Open()
         Catch ex As Exception
@@ -210,6 +212,8 @@ Partial Public Class CLS_gMaestraDAL
             newconn.Close()
             MessageBox.Show(ex.Message.ToString)
             Return Nothing
+        Finally
+            newconn.Close()
         End Try
     End Function
 
