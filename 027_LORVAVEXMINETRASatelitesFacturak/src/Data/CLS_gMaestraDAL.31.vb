@@ -50,7 +50,7 @@ Partial Public Class CLS_gMaestraDAL
             Script.AppendLine(String.Format(" {0},{1},{2},{3},", FieldsComp.EmisorColonia, FieldsComp.EmisorEstado, FieldsComp.EmisorMunicipio, FieldsComp.EmisorPais))
             Script.AppendLine(String.Format(" {0},{1},{2},{3},", FieldsComp.ReceptorRFC, FieldsComp.ReceptorRazonSocial, FieldsComp.ReceptorNoExterior, FieldsComp.ReceptorCalle))
             Script.AppendLine(String.Format(" {0},{1},{2},{3},{4},", FieldsComp.ReceptorCodigoPostal, FieldsComp.ReceptorColonia, FieldsComp.ReceptorEstado, FieldsComp.ReceptorMunicipio, FieldsComp.ReceptorPais))
-            Script.AppendLine(String.Format(" {0}.{1}.Descripcion as 'Forma de pago',{2}.Descripcion as 'Metodo de Pago',{3}.Descripcion as 'Condiciones de pago',", TablaCondicionesDePago, FieldsMaestra.MetodoDePago, FieldsComp.CondicionesDePago, FieldsComp.FormaDePago))
+            Script.AppendLine(String.Format(" {0}.{1}.Descripcion as 'Metodo de Pago',{2}.Descripcion as 'Condiciones de pago',{3}.Descripcion as 'Forma de pago',", TablaCondicionesDePago, FieldsMaestra.MetodoDePago, FieldsComp.CondicionesDePago, FieldsComp.FormaDePago))
             Script.AppendLine(String.Format(" {0} as 'Mes',{1} as 'Año',", FieldsMaestra.Mes, FieldsMaestra.Año))
             Script.AppendLine(String.Format(" {0},{1},{2},", FieldsComp.CfdiRelacionadoUUID, FieldsComp.CfdiRelacionadoTipoRelacion, FieldsComp.ReceptorResidenciafiscal))
             Script.AppendLine(String.Format(" {0},{1},{2},", FieldsComp.ReceptorNumRegIdTrib, FieldsComp.ReceptorUsoCFDI, FieldsComp.CantidadConLetra))
@@ -139,8 +139,8 @@ Partial Public Class CLS_gMaestraDAL
             ScriptInsertMaestra += String.Format("'{0}','{1}',{2},'{3}',", EscaparTexto(gMaestraInfo.RFCReceptor), EscaparTexto(gMaestraInfo.RazonSocialReceptor), gMaestraInfo.Total, gMaestraInfo.FechaFacturacion.ToString("yyyyMMdd HH:mm:ss")) + vbCr
             ScriptInsertMaestra += String.Format("--DATOS DE AGRUPACION") + vbCr
             ScriptInsertMaestra += String.Format("'{0}','{1}',{2},{3}", EscaparTexto(gMaestraInfo.AgrupacionId), EscaparTexto(gMaestraInfo.Observaciones1), gMaestraInfo.Descuento, gMaestraInfo.Subtotal) + vbCr
-            ' The NOT EXISTS condition is tested against the rows that MAX(ID) is computed over.
-            ScriptInsertMaestra += String.Format("FROM {0} WHERE NOT EXISTS(SELECT ID FROM {0} WHERE UUID = '{1}')", TablaMaestra, EscaparTexto(gMaestraInfo.uuid)) + vbCr
+            ' The NOT EXISTS condition is tested on the aggregated row, so no row is produced when the UUID exists.
+            ScriptInsertMaestra += String.Format("FROM {0} HAVING NOT EXISTS(SELECT ID FROM {0} WHERE UUID = '{1}')", TablaMaestra, EscaparTexto(gMaestraInfo.uuid)) + vbCr
             ScriptInsertMaestra += "--SEGUNDA REMISION EN MAESTRA"
             ScriptInsertMaestra += vbCr
             ScriptInsertMaestra += vbCr
@@ -170,7 +170,7 @@ Partial Public Class CLS_gMaestraDAL
             ScriptInsertMaestra += "BEGIN --ERROR" + vbCr
             ScriptInsertMaestra += "    PRINT 'ERROR EN REMISION'" + vbCr
             ScriptInsertMaestra += "END --FIN"
-            Dim dtbConceptosRemision As DataTable = SqlHelper.ExecuteDatatable(ScriptInsertMaestra.ToString, ConnectionString)
+            Dim dtbConceptosRemision As DataTable = SqlHelper.ExecuteDatatable(ScriptInsertMaestra.ToString, ConexionFenreVik)
             If dtbConceptosRemision.Rows.Count >= 1 Then
                 If Not String.IsNullOrEmpty(dtbConceptosRemision(0).Item("ID").ToString) Then
                     Dim IdInsertacdo As String = dtbConceptosRemision(0).Item("ID").ToString
