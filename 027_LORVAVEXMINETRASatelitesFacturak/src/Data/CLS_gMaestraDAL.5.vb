@@ -178,7 +178,10 @@ Partial Public Class CLS_gMaestraDAL
                 ' XML is the last column and has no trailing comma. The FROM clause follows it
                 ' directly.
                 vSql.AppendLine(String.Format("{0}", FieldName.XML))
-                vSql.AppendLine(String.Format("from {0} Where {1}  between '{2}' and  '{3}' ", strHeaderTable, FieldName.FechaTimbrado, FechaInicial.ToString("yyyy/MM/dd"), FechaFinal.ToString("yyyy/MM/dd")))
+                ' The business layer passes the origins unquoted ("Clientes,Proveedores,Recibos de Nómina"):
+                ' each one is quoted here, so that BuildLiteralList keeps the spaces inside its name.
+                If Not String.IsNullOrEmpty(Origen) AndAlso Not Origen.Contains("'") Then Origen = "'" & String.Join("','", Origen.Split(","c).Select(Function(o) o.Trim())) & "'"
+                vSql.AppendLine(String.Format("from {0} Where {1}  between '{2}' and  '{3}' and {4} IN ({5}) ", strHeaderTable, FieldName.FechaTimbrado, FechaInicial.ToString("yyyy/MM/dd"), FechaFinal.ToString("yyyy/MM/dd"), FieldName.Origen, BuildLiteralList(If(String.IsNullOrEmpty(Origen), "'Clientes','Proveedores','Recibos de Nómina'", Origen))))
 
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(vSql.ToString, ConnectionString)
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
