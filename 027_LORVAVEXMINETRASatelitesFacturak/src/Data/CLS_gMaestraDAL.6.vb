@@ -33,8 +33,8 @@ Namespace Data
                     If Origen = "'Recibos de Nómina'" Then
                         'preguntamos si tiene algo en el Origen
                         'para determinar si se tiene que incluir esta condicion
-                        Dim OrigenCondition As String = String.Format("Where {0} = '3'", FieldName.Origen)
-                        Dim OrigenConditionNomina As String = String.Format("Where {0} = '2'", FieldName.Origen)
+                        Dim OrigenCondition As String = String.Empty
+                        Dim OrigenConditionNomina As String = String.Empty
 
                         If CInt(SqlHelper.ExecuteScalar(String.Format("Select count(IdGrupoIdentificador) from isr_iden_indicadores_param with(nolock) Where Iniciales='{0}' And ID=30", Iniciales), CONFIG.SystemConnectionString)) > 0 Then
                             OrigenCondition += String.Format(" And H.{0}<>'{1}' ", FieldName.Serie, Iniciales)
@@ -77,8 +77,8 @@ Namespace Data
                     Else
                         'preguntamos si tiene algo en el Origen
                         'para determinar si se tiene que incluir esta condicion
-                        Dim OrigenCondition As String = String.Format("Where {0} = '3'", FieldName.Origen)
-                        Dim OrigenConditionNomina As String = String.Format("Where {0} = '2'", FieldName.Origen)
+                        Dim OrigenCondition As String = String.Empty
+                        Dim OrigenConditionNomina As String = String.Empty
 
                         If CInt(SqlHelper.ExecuteScalar(String.Format("Select count(IdGrupoIdentificador) from isr_iden_indicadores_param with(nolock) Where Iniciales='{0}' And ID=30", Iniciales), CONFIG.SystemConnectionString)) > 0 Then
                             OrigenCondition += String.Format(" And H.{0}<>'{1}' ", FieldName.Serie, Iniciales)
@@ -142,8 +142,8 @@ Namespace Data
 
                     'preguntamos si tiene algo en el Origen
                     'para determinar si se tiene que incluir esta condicion
-                    Dim OrigenCondition As String = String.Format("Where {0} = '3'", FieldName.Origen)
-                    Dim OrigenConditionNomina As String = String.Format("Where {0} = '2'", FieldName.Origen)
+                    Dim OrigenCondition As String = String.Empty
+                    Dim OrigenConditionNomina As String = String.Empty
                     Dim Iniciales As String = Replace(gUsuario.Iniciales, "'", "''")
 
                     If CInt(SqlHelper.ExecuteScalar(String.Format("Select count(IdGrupoIdentificador) from isr_iden_indicadores_param with(nolock) Where Iniciales='{0}' And ID=30", Iniciales), CONFIG.SystemConnectionString)) > 0 Then
@@ -182,7 +182,7 @@ Namespace Data
                     End If
 
                     If FieldName.Folio = "GenerarPromedioFacturasBarras" Then
-                        sSQL.AppendLine("Where Motivo in ('01','02','03','04')")
+                        WhereSerieSucursal += " And Motivo in ('01','02','03','04')"
                     End If
 
                     sSQL.AppendLine(String.Format("From {0} H
