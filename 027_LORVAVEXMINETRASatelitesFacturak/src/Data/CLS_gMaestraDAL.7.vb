@@ -114,26 +114,26 @@ Namespace Data
                 eBOOKsql.ConnectionString = hi
                 Me.hg = eBOOKsql.GetHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(Me.hg) Then
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4}", FieldName.ID, FieldName.AgrupacionId,
+                    fields.AppendLine(String.Format("select {0}, {1}, {2}, {3}, {4},", FieldName.ID, FieldName.AgrupacionId,
                                                        FieldName.Año, FieldName.Cancelado, FieldName.CanceladoContabilizado))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}", FieldName.ClaveNomina, FieldName.FechaFacturacion, FieldName.FechaGeneracionPoliza, FieldName.FechaPago))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4}", FieldName.FechaTimbrado, FieldName.Folio, FieldName.IdPDF, FieldName.Informacion, FieldName.IsValid))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4}", FieldName.Iva, FieldName.Mes, FieldName.Moneda, FieldName.Origen, FieldName.PeriodicidadPago))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4}", FieldName.PolizaGenerada, FieldName.RazonSocialEmisor, FieldName.RazonSocialReceptor, FieldName.RFCEmisor, FieldName.RFCReceptor))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4}", FieldName.Serie, FieldName.Subtotal, FieldName.TipoComprobante, FieldName.TipoDeCambio, FieldName.TipoNomina))
-                    fields.AppendLine(String.Format("{0}, {1}", FieldName.Total, FieldName.uuid))
-                    fields.AppendLine(String.Format("{0}", FieldName.AcuseCancelado))
-                    fields.AppendLine(String.Format("{0}", FieldName.ISHPorcentaje))
-                    fields.AppendLine(String.Format("{0}", FieldName.ISHImporte))
-                    fields.AppendLine(String.Format("{0}", FieldName.VersionCFDI))
-                    fields.AppendLine(String.Format("{0}", FieldName.FormaDePago))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3},", FieldName.ClaveNomina, FieldName.FechaFacturacion, FieldName.FechaGeneracionPoliza, FieldName.FechaPago))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4},", FieldName.FechaTimbrado, FieldName.Folio, FieldName.IdPDF, FieldName.Informacion, FieldName.IsValid))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4},", FieldName.Iva, FieldName.Mes, FieldName.Moneda, FieldName.Origen, FieldName.PeriodicidadPago))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4},", FieldName.PolizaGenerada, FieldName.RazonSocialEmisor, FieldName.RazonSocialReceptor, FieldName.RFCEmisor, FieldName.RFCReceptor))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4},", FieldName.Serie, FieldName.Subtotal, FieldName.TipoComprobante, FieldName.TipoDeCambio, FieldName.TipoNomina))
+                    fields.AppendLine(String.Format("{0}, {1},", FieldName.Total, FieldName.uuid))
+                    fields.AppendLine(String.Format("{0},", FieldName.AcuseCancelado))
+                    fields.AppendLine(String.Format("{0},", FieldName.ISHPorcentaje))
+                    fields.AppendLine(String.Format("{0},", FieldName.ISHImporte))
+                    fields.AppendLine(String.Format("{0},", FieldName.VersionCFDI))
+                    fields.AppendLine(String.Format("{0},", FieldName.FormaDePago))
                     fields.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
 
                     If IncludeXML Then
-                        fields.AppendLine(String.Format("{0}", FieldName.XML))
+                        fields.AppendLine(String.Format(", {0}", FieldName.XML))
                     End If
 
-                    fields.AppendLine(String.Format("from {0} where mes='{1}' and año={2}", hg, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
+                    fields.AppendLine(String.Format("from {0} where {3}='{1}' and {4}={2}", hg, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
 
                     Dim dt As DataTable = SqlHelper.ExecuteDatatable(fields.ToString, Me.ConnectionString)
                     If dt IsNot Nothing Then
@@ -178,33 +178,33 @@ Namespace Data
 
                     Dim f2 As String = String.Format("{0} {1}", filtroFolio, filtroSerie)
 
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}", FieldName.ID, FieldName.AgrupacionId,
+                    fields.AppendLine(String.Format("select {0}, {1}, {2}, {3},", FieldName.ID, FieldName.AgrupacionId,
                                                        FieldName.Año, FieldName.Cancelado))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}", FieldName.ClaveNomina, FieldName.FechaFacturacion, FieldName.FechaPago))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}", FieldName.FechaTimbrado, FieldName.Folio, FieldName.IdPDF, FieldName.IsValid))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4}", FieldName.Iva, FieldName.Mes, FieldName.Moneda, FieldName.Origen, FieldName.PeriodicidadPago))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}", FieldName.RazonSocialEmisor, FieldName.RazonSocialReceptor, FieldName.RFCEmisor, FieldName.RFCReceptor))
-                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}", FieldName.Serie, FieldName.Subtotal, FieldName.TipoDeCambio, FieldName.TipoNomina))
-                    fields.AppendLine(String.Format("{0}, {1}", FieldName.Origen, FieldName.TipoComprobante))
+                    fields.AppendLine(String.Format("{0}, {1}, {2},", FieldName.ClaveNomina, FieldName.FechaFacturacion, FieldName.FechaPago))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3},", FieldName.FechaTimbrado, FieldName.Folio, FieldName.IdPDF, FieldName.IsValid))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3}, {4},", FieldName.Iva, FieldName.Mes, FieldName.Moneda, FieldName.Origen, FieldName.PeriodicidadPago))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3},", FieldName.RazonSocialEmisor, FieldName.RazonSocialReceptor, FieldName.RFCEmisor, FieldName.RFCReceptor))
+                    fields.AppendLine(String.Format("{0}, {1}, {2}, {3},", FieldName.Serie, FieldName.Subtotal, FieldName.TipoDeCambio, FieldName.TipoNomina))
+                    fields.AppendLine(String.Format("{0}, {1},", FieldName.Origen, FieldName.TipoComprobante))
 
-                    fields.AppendLine(String.Format("{0}, {1}", FieldName.Total, FieldName.uuid))
-                    fields.AppendLine(String.Format("{0}", FieldName.Descuento))
-                    fields.AppendLine(String.Format("{0}", FieldName.ISHPorcentaje))
-                    fields.AppendLine(String.Format("{0}", FieldName.ISHImporte))
-                    fields.AppendLine(String.Format("{0}", FieldName.VersionCFDI))
-                    fields.AppendLine(String.Format("{0}", FieldName.FormaDePago))
+                    fields.AppendLine(String.Format("{0}, {1},", FieldName.Total, FieldName.uuid))
+                    fields.AppendLine(String.Format("{0},", FieldName.Descuento))
+                    fields.AppendLine(String.Format("{0},", FieldName.ISHPorcentaje))
+                    fields.AppendLine(String.Format("{0},", FieldName.ISHImporte))
+                    fields.AppendLine(String.Format("{0},", FieldName.VersionCFDI))
+                    fields.AppendLine(String.Format("{0},", FieldName.FormaDePago))
                     fields.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
-                    fields.AppendLine(String.Format("from {0} where mes='{1}' and año={2}", hg, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
+                    fields.AppendLine(String.Format("from {0} where {3}='{1}' and {4}={2}", hg, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
                     '1. FieldName.Origen, 2. Origen 3. f2
                     fields.AppendLine(String.Format("and {0} in ({1}) {2}", FieldName.Origen, Origen, f2))
 
-                    fields.AppendLine(String.Format("{0}", FieldName.TipoComprobante))
+                    fields.AppendLine(String.Format("and {0}<>''", FieldName.TipoComprobante))
 
-                    fields.AppendLine(String.Format("{0}", FieldName.uuid))
+                    fields.AppendLine(String.Format("and {0}<>''", FieldName.uuid))
 
 
                     If IncludeCancelled = False Then
-                        fields.AppendLine(String.Format("{0}", FieldName.Cancelado))
+                        fields.AppendLine(String.Format("and ISNULL({0},0)=0", FieldName.Cancelado))
                     End If
 
                     Dim dt As DataTable = SqlHelper.ExecuteDatatable(fields.ToString, Me.ConnectionString, 1800)
@@ -300,7 +300,7 @@ Namespace Data
 
                 If Me.BookName = "Clientes" Then
                     Dim HeaderComplmentoPago As String = eBOOKsql.GetHeaderTableName(
-                        String.Format("{0}Complemento_Pago", "Proveedores"))
+                        String.Format("{0}Complemento_Pago", "Clientes"))
                     Dim HeaderClNC As String = eBOOKsql.GetHeaderTableName("NotasDeCreditoClientes")
                     cmp = HeaderComplmentoPago
                     cplemp = HeaderClNC
@@ -343,6 +343,9 @@ Namespace Data
                 sqlstring.AppendLine(String.Format("{0},", FieldsMaestra.Moneda))
                 sqlstring.AppendLine(String.Format("{0}", FieldsMaestra.TipoDeCambio))
                 sqlstring.AppendLine(String.Format("from {0} where {1}<>''", cmp, FieldsMaestra.uuid))
+                If Not String.IsNullOrEmpty(UUIDs) Then
+                    sqlstring.AppendLine(String.Format("and ID in (select ID from @NC)"))
+                End If
                 sqlstring.AppendLine(String.Format("order by ID"))
                 sqlstring.AppendLine(String.Format(" "))
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(sqlstring.ToString(), CONFIG.CONN_STRING_BOOK, 900)
