@@ -134,8 +134,6 @@ Partial Public Class CLS_gMaestraDAL
 
             Dim sb As New StringBuilder
 
-            sb.AppendLine(String.Format(" tbC.{0}", FieldsMaestra.uuid))
-
             ' Unlike GetNCDtByUUIDs2, this method always builds the UUID block and takes no table
             ' name from the caller.
             sb.AppendLine(String.Format("SELECT *"))
