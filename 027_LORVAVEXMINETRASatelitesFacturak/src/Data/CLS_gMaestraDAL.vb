@@ -247,13 +247,13 @@ Namespace Data
 
                 If Not String.IsNullOrEmpty(m_HeaderTableName) Then ''si es que encontro el nomarmaestra
 
-                    Dim o_resultado As String = DataAccess.SqlHelper.ExecuteScalar( _
+                    Dim o_resultado As Object = DataAccess.SqlHelper.ExecuteScalar( _
                                                       String.Format( _
                                                       "SELECT {2} FROM {0} WHERE gMaestraID = {1}", _
                                                        m_HeaderTableName, gMaestraID, _
                                                       Me.FieldName.AcuseCancelado), _
                                                               Me.ConnectionString)
-                    Return o_resultado
+                    Return If(o_resultado Is Nothing, Nothing, o_resultado.ToString)
 
 
                 End If
@@ -286,12 +286,12 @@ Namespace Data
 
                 If Not String.IsNullOrEmpty(m_HeaderTableName) Then ''si es que encontro el nomarmaestra
 
-                    Dim o_resultado As String = DataAccess.SqlHelper.ExecuteScalar( _
+                    Dim o_resultado As Object = DataAccess.SqlHelper.ExecuteScalar( _
                                                       String.Format( _
                                                       "SELECT {0} FROM {1} WHERE {2} = '{3}'", _
                                                       Me.FieldName.AcuseCancelado, m_HeaderTableName, _
                                                       Me.FieldName.uuid, If(UUID, String.Empty).Replace("'", "''")), Me.ConnectionString)
-                    Return o_resultado
+                    Return If(o_resultado Is Nothing, Nothing, o_resultado.ToString)
 
 
                 End If
@@ -324,13 +324,13 @@ Namespace Data
 
                 If Not String.IsNullOrEmpty(m_HeaderTableName) Then ''si es que encontro el nomarmaestra
 
-                    Dim o_resultado As String = DataAccess.SqlHelper.ExecuteScalar( _
+                    Dim o_resultado As Object = DataAccess.SqlHelper.ExecuteScalar( _
                                                       String.Format( _
                                                       "SELECT {2} FROM {0} WHERE gMaestraID = {1}", _
                                                        m_HeaderTableName, gMaestraID, _
                                                       fieldName.XML), _
                                                               Me.ConnectionString)
-                    Return o_resultado
+                    Return If(o_resultado Is Nothing, Nothing, o_resultado.ToString)
 
 
                 End If
