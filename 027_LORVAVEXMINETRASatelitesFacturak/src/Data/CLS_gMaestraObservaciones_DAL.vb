@@ -206,7 +206,7 @@ Public Class CLS_gMaestraObservaciones_DAL
             End If
 
             ' Without ORDER BY, duplicate UUID rows give no fixed choice of which flag is read.
-            Dim Result As String = PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("select top 1 PagoEfectuadoSN from [{0}] where UUID = '{1}'", header, Replace(UUID, "'", "''")), ConnectionString)
+            Dim Result As String = Convert.ToString(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("select top 1 PagoEfectuadoSN from [{0}] where UUID = '{1}'", header, Replace(UUID, "'", "''")), ConnectionString))
             If Not String.IsNullOrWhiteSpace(Result) Then
                 ' Trimming and upper-casing make the match ignore case and padding. For example, "
                 ' si " becomes "SI" before it is compared.
