@@ -254,7 +254,7 @@ Public Class CLS_gRetencionesDAL
             dbook.ConnectionString = Me.m_Connectionstring
             mTableName = dbook.GetHeaderTableName(BookName)
             If String.IsNullOrEmpty(mTableName) Then Return 0
-            Return DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} Where id = {1}", mTableName, Id), ConnectionString, 0)
+            Return DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} Where id = {1}; SELECT @@ROWCOUNT", mTableName, Id), ConnectionString, 0)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
