@@ -45,7 +45,13 @@ Namespace Data
 					Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE {1}", m_TableName, Filtro), conn, 0)
 					If (dt IsNot Nothing) Then
 						If (dt.Rows.Count > 0) Then
-							Return GetEntityObjects(dt.Rows(0))
+							Dim previo As String = Me.ConnectionString
+							Me.ConnectionString = conn
+							Try
+								Return GetEntityObjects(dt.Rows(0))
+							Finally
+								Me.ConnectionString = previo
+							End Try
 						End If
 					End If
 				End If
@@ -305,7 +311,7 @@ Namespace Data
                 Tabla.ConnectionString = Me.ConnectionString
                 m_TableName = Tabla.GetHeaderTableName(BookName)
 				If (Not String.IsNullOrEmpty(m_TableName)) Then
-                    Return CInt(SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE Id = {1}", m_TableName, Id), ConnectionString, 0))
+                    Return CInt(SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE Id = {1}; SELECT @@ROWCOUNT", m_TableName, Id), ConnectionString, 0))
 				End If
 			Catch ex As Exception
 				Throw New Exception(ex.Message)
