@@ -288,12 +288,12 @@ Public Class CLS_BitacoraMultimepresa_DAL
 
             Sql.AppendFormat("SELECT ")
             Sql.AppendFormat(" A.{0},", "Id")
-            Sql.AppendFormat(" A.{0},", "UUID")
-            Sql.AppendFormat(" A.{0},", "Fecha_Creacion")
-            Sql.AppendFormat(" A.{0},", "Realizado_Por")
-            Sql.AppendFormat(" A.{0},", "Archivo")
-            Sql.AppendFormat(" A.{0},", "Empresa")
-            Sql.AppendFormat(" A.{0},", "Status")
+            Sql.AppendFormat(" B.{0},", "UUID")
+            Sql.AppendFormat(" B.{0},", "Fecha_Creacion")
+            Sql.AppendFormat(" B.{0},", "Realizado_Por")
+            Sql.AppendFormat(" B.{0},", "Archivo")
+            Sql.AppendFormat(" B.{0},", "Empresa")
+            Sql.AppendFormat(" B.{0},", "Status")
             Sql.AppendFormat(" B.{0}", "Mensaje")
             Sql.AppendFormat(" FROM {0} A", HeaderTableName)
             Sql.AppendFormat(" INNER JOIN {0}_record_table B", DetailTableName, "Id", "Id")
@@ -313,10 +313,7 @@ Public Class CLS_BitacoraMultimepresa_DAL
     Public Sub UpdateStatuImport(FileNames As String)
         Try
             If Not String.IsNullOrEmpty(FileNames) Then
-                Dim Sql As New StringBuilder
-                Sql.AppendFormat("UPDATE 3937_TABLE_DET SET status = 'Importado' ", FileNames)
-
-                EVRERA.DataAccess.SqlHelper.ExecuteScalar(Sql.ToString, ConnectionString)
+                UpdateStatuImport(FileNames, "Archivo", "Importado")
             End If
         Catch ex As Exception
             Throw New Exception(String.Format("Error al cargar la consulta de la unidad   {0}", ex.Message))
