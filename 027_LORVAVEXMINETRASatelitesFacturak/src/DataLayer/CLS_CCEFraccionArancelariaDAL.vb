@@ -47,16 +47,16 @@ Public Class CLS_CCEFraccionArancelariaDAL
             For Each row As DataRow In TablaFraccion.Rows
 
                 sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName, SqlText(row(0))))
-                sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName))
+                sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName, SqlText(row(0))))
                 ' row(0) to row(6) fill the seven history columns after FECHA_CAMBIO, by position.
                 ' row(7) is also read as an argument, so the table needs at least eight columns.
                 sbSql.AppendLine(String.Format("insert into set_history (USR, FECHA_CAMBIO, CVE_FRACC, NOMBRE_FRACC, UNIDAD_FRACC, CANT_UNIDAD_FRACC, PORC_D_IMPORT, PORC_TASA_DIESEL, PORC_GASOLINA) values ('{0}', getdate(), '{1}', '{2}', '{3}', '{4}', '{5}', '{6}', '{7}')", SqlText([GLOBAL].gUsuario.Iniciales), SqlText(row(0)), SqlText(row(1)), SqlText(row(2)), SqlText(row(3)), SqlText(row(4)), SqlText(row(5)), SqlText(row(6)), SqlText(row(7))))
 
             Next
 
-            sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName))
-            sbSql.AppendLine("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'")
-            sbSql.AppendLine(String.Format("update CONF_BLOQ set Code = 'Cat ' + [Code] where Code = '{1}'", BookName))
+            sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName, BookName))
+            sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName, BookName))
+            sbSql.AppendLine(String.Format("update CONF_BLOQ set Code = 'Cat ' + [Code] where Code = '{1}'", BookName, BookName))
             sbSql.AppendLine(String.Format("update CONF_BLOQ set [Description] = 'Cat ' + [Description] where Code = 'Cat {0}'", BookName))
 
         End If
