@@ -47,16 +47,16 @@ Public Class CLS_CCEIncotermDAL
             For Each row As DataRow In TablaIncoterm.Rows
 
                 sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName, SqlText(row(0))))
-                sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName))
+                sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName, SqlText(row(0))))
                 ' row(0) and row(1) fill CLAVE_INCOTERM and DESCRIPCION_INCOTERM by position, so
                 ' the table needs at least two columns in that order.
                 sbSql.AppendLine(String.Format("insert into set_history (USR, FECHA_CAMBIO, CLAVE_INCOTERM, DESCRIPCION_INCOTERM) values ('{0}', getdate(), '{1}', '{2}')", SqlText([GLOBAL].gUsuario.Iniciales), SqlText(row(0)), SqlText(row(1))))
 
             Next
 
-            sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName))
-            sbSql.AppendLine("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'")
-            sbSql.AppendLine(String.Format("update CONF_BLOQ set Code = 'Cat ' + [Code] where Code = '{1}'", BookName))
+            sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName, BookName))
+            sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName, BookName))
+            sbSql.AppendLine(String.Format("update CONF_BLOQ set Code = 'Cat ' + [Code] where Code = '{1}'", BookName, BookName))
             sbSql.AppendLine(String.Format("update CONF_BLOQ set [Description] = 'Cat ' + [Description] where Code = 'Cat {0}'", BookName))
 
         End If
