@@ -47,16 +47,16 @@ Public Class CLS_CCELocalidadDAL
             For Each row As DataRow In TablaLocalidad.Rows
 
                 sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName, SqlText(row(0))))
-                sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName))
+                sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName, SqlText(row(0))))
                 ' row(0), row(1) and row(2) fill CVE_CP, CVE_COLONIA and NOMBRE_COLONIA by
                 ' position, so the table needs at least three columns in that order.
                 sbSql.AppendLine(String.Format("insert into set_history (USR, FECHA_CAMBIO, CVE_CP, CVE_COLONIA, NOMBRE_COLONIA) values ('{0}', getdate(), '{1}', '{2}', '{3}')", SqlText([GLOBAL].gUsuario.Iniciales), SqlText(row(0)), SqlText(row(1)), SqlText(row(2))))
 
             Next
 
-            sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName))
-            sbSql.AppendLine("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'")
-            sbSql.AppendLine(String.Format("update CONF_BLOQ set Code = 'Cat ' + [Code] where Code = '{1}'", BookName))
+            sbSql.AppendLine(String.Format("update {0} set [Description] = '{1}' where Code = '{1}'", BookName, SqlText(BookName)))
+            sbSql.AppendLine(String.Format("update {0} set [Code] = 'Cat ' + [Code] where Code = '{1}'", BookName, SqlText(BookName)))
+            sbSql.AppendLine(String.Format("update CONF_BLOQ set Code = 'Cat ' + [Code] where Code = '{1}'", BookName, SqlText(BookName)))
             sbSql.AppendLine(String.Format("update CONF_BLOQ set [Description] = 'Cat ' + [Description] where Code = 'Cat {0}'", BookName))
 
         End If
