@@ -45,7 +45,7 @@ Namespace DataLayer
                         ' history insert below runs for every row, new or not. Doubling quotes
                         ' keeps a value such as a'b inside the literal as a''b.
                         sqlStr.AppendLine(String.Format("if not EXISTS(SELECT Contabilidad.Field1 FROM cceMotivoTraslado as Contabilidad,CFDI_Motivo_Traslado as CfdiMT WHERE Contabilidad.Field1='{0}' AND CfdiMT.Id_Motivo_Traslado='{0}')", r(0).ToString.Replace("'", "''"), Me.m_BookName))
-                        sqlStr.AppendLine(String.Format("INSERT INTO cceMotivoTraslado(Field1,Date1,Date2,Field5,Field2,Field3,Field4,Field6,Field7) SELECT Id_Motivo_Traslado,getdate(),getdate(),'i','{0}',Motivo_Traslado,Descripcion,'o',''  FROM CFDI_Motivo_Traslado WHERE Id_Motivo_Traslado='{0}'", Me.m_BookName))
+                        sqlStr.AppendLine(String.Format("INSERT INTO cceMotivoTraslado(Field1,Date1,Date2,Field5,Field2,Field3,Field4,Field6,Field7) SELECT Id_Motivo_Traslado,getdate(),getdate(),'i','{0}',Motivo_Traslado,Descripcion,'o',''  FROM CFDI_Motivo_Traslado WHERE Id_Motivo_Traslado='{1}'", Me.m_BookName, r(0).ToString.Replace("'", "''")))
                         ' New rows get 'i' in Field5, and that value becomes the history Event.
                         ' Appending "" turns a Nothing Iniciales into an empty string before
                         ' Replace is called.
@@ -57,7 +57,7 @@ Namespace DataLayer
                     sqlStr.AppendLine("DELETE FROM cceMotivoTraslado WHERE Account in(SELECT Account_Item FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null) AND (Field5 <> 'd')")
                     ' Copies orphaned items to history before the next statement deletes them.
                     ' Swapping the two loses that history.
-                    sqlStr.AppendLine(String.Format("INSERT INTO cceMotivoTraslado_Item_His(Account_Item,Date1,Date2,User_Id,Field1,Field2,Field3,Field4,Field5,Field6,Field7) SELECT Account_Item,getdate(),getdate(),'{0}',Field1,Field2,Field3,Field4,Field5,Field6,Field7 FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null AND (Field5 <> 'd')", Me.m_BookName))
+                    sqlStr.AppendLine(String.Format("INSERT INTO cceMotivoTraslado_Item_His(Account_Item,Date1,Date2,User_Id,Field1,Field2,Field3,Field4,Field5,Field6,Field7) SELECT a.Account_Item,getdate(),getdate(),'{0}',a.Field1,a.Field2,a.Field3,a.Field4,a.Field5,a.Field6,a.Field7 FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null AND (a.Field5 <> 'd')", Me.m_BookName))
                     sqlStr.AppendLine(String.Format("DELETE FROM cceMotivoTraslado_Item WHERE Account in(SELECT Account_Item FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null)", Me.m_BookName))
                 End If
             End If
