@@ -47,10 +47,10 @@ Namespace DataLayer
                         ' In this book the status flag is Field4, not Field5, and new rows get 'i'
                         ' there. History takes its Event from Field4, and the 'd' filters below
                         ' test Field4 as well.
-                        sqlStr.AppendLine(String.Format("INSERT INTO cceMunicipio(Field1, Date1, Date2, Field4, Field2, Field5, Field7, Field3) SELECT Id, getdate(), getdate(), 'i', '{0}', Nombre, Descripcion,''  FROM CFDI_Municipio WHERE Id='{0}'", Me.m_BookName))
+                        sqlStr.AppendLine(String.Format("INSERT INTO cceMunicipio(Field1, Date1, Date2, Field4, Field2, Field5, Field7, Field3) SELECT Id, getdate(), getdate(), 'i', '{0}', Nombre, Descripcion,''  FROM CFDI_Municipio WHERE Id='{1}'", Me.m_BookName, r(0).ToString.Replace("'", "''")))
                         ' Appending "" turns a Nothing Iniciales into an empty string before
                         ' Replace is called.
-                        sqlStr.AppendLine(String.Format("INSERT INTO cceMunicipio_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Field1, getdate(), getdate(), Field4, '{0}', '{1}' as Field2, '{2}' as Field3, Field5, Field6, Field7, Field8 FROM  cceMunicipio WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''"), r(2).ToString.Replace("'", "''")))
+                        sqlStr.AppendLine(String.Format("INSERT INTO cceMunicipio_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Field1, getdate(), getdate(), Field4, '{0}', '{1}' as Field1, '{2}' as Field2, '{3}' as Field3, Field5, Field6, Field7, Field8 FROM  cceMunicipio WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''"), r(2).ToString.Replace("'", "''")))
                     Next
                     ' Removes rows whose Id is gone from CFDI_Municipio. It runs first so items
                     ' orphaned here are archived and removed later in the same batch.
@@ -58,7 +58,7 @@ Namespace DataLayer
                     sqlStr.AppendLine("DELETE FROM cceMunicipio WHERE Account in(SELECT Account_Item FROM cceMunicipio_Item as a LEFT JOIN cceMunicipio as b On a.Account=b.Account WHERE b.Account is null) AND (Field4 <> 'd')")
                     ' Archives orphaned items before the next statement deletes them. Reversing
                     ' the order loses the history.
-                    sqlStr.AppendLine(String.Format("INSERT INTO cceMunicipio_Item_His(Account_Item, Date1, Date2, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Account_Item, getdate(), getdate(), '{0}', Field1, Field2, Field3, Field4, Field5, Field6, Field7 FROM cceMunicipio_Item as a LEFT JOIN cceMunicipio as b On a.Account=b.Account WHERE b.Account is null AND (Field4 <> 'd')", Me.m_BookName))
+                    sqlStr.AppendLine(String.Format("INSERT INTO cceMunicipio_Item_His(Account_Item, Date1, Date2, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT a.Account_Item, getdate(), getdate(), '{0}', a.Field1, a.Field2, a.Field3, a.Field4, a.Field5, a.Field6, a.Field7 FROM cceMunicipio_Item as a LEFT JOIN cceMunicipio as b On a.Account=b.Account WHERE b.Account is null AND (a.Field4 <> 'd')", Me.m_BookName))
                     sqlStr.AppendLine(String.Format("DELETE FROM cceMunicipio_Item WHERE Account in(SELECT Account_Item FROM cceMunicipio_Item as a LEFT JOIN cceMunicipio as b On a.Account=b.Account WHERE b.Account is null)", Me.m_BookName))
                 End If
             End If
