@@ -46,7 +46,7 @@ Namespace DataLayer
                         sqlStr.AppendLine(String.Format("if not EXISTS(SELECT Contabilidad.Field1 FROM cceUnidadAduana as Contabilidad, CFDI_Aduana as CfdiA WHERE Contabilidad.Field1='{0}' AND CfdiA.ClaveU='{0}')", r(0).ToString.Replace("'", "''"), Me.m_BookName))
                         ' New rows get 'i' in Field5, which history records as Event, and Field3
                         ' takes the source Descripcion.
-                        sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana(Field1, Date1, Date2, Field5, Field2, Field3) SELECT ClaveU, getdate(), getdate(), 'i', '{0}', Descripcion FROM CFDI_Aduana WHERE ClaveU='{0}'", Me.m_BookName))
+                        sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana(Field1, Date1, Date2, Field5, Field2, Field3) SELECT ClaveU, getdate(), getdate(), 'i', '{0}', Descripcion FROM CFDI_Aduana WHERE ClaveU='{1}'", Me.m_BookName, r(0).ToString.Replace("'", "''")))
                         ' Appending "" makes a Nothing Iniciales an empty string before Replace is
                         ' called.
                         sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Field1, getdate(), getdate(), Field5, '{0}', '{1}' as Field2, '{2}' as Field3, Field4, Field5, Field6, Field7 FROM  cceUnidadAduana WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''")))
