@@ -44,16 +44,16 @@ Namespace DataLayer
                         sqlStr.AppendLine(String.Format("if not EXISTS(SELECT Contabilidad.Field1 FROM CFDIAduana as Contabilidad WHERE Contabilidad.Field1='{0}')", r(0).ToString.Replace("'", "''"), Me.m_BookName))
                         ' The status flag here is Field4 ('i' for new rows), and Field5 holds
                         ' UnidadesTraslado, which history stores in Field3.
-                        sqlStr.AppendLine(String.Format("INSERT INTO CFDIAduana(Field1, Date1, Date2, Field4, Field2, Field5) SELECT ClaveU, getdate(), getdate(), 'i', '{0}', UnidadesTraslado FROM CFDI_Aduana WHERE ClaveU='{0}'", Me.m_BookName))
+                        sqlStr.AppendLine(String.Format("INSERT INTO CFDIAduana(Field1, Date1, Date2, Field4, Field2, Field5) SELECT ClaveU, getdate(), getdate(), 'i', '{0}', UnidadesTraslado FROM CFDI_Aduana WHERE ClaveU='{1}'", Me.m_BookName, r(0).ToString.Replace("'", "''")))
                         ' Appending "" makes a Nothing Iniciales an empty string before Replace is
                         ' called.
                         sqlStr.AppendLine(String.Format("INSERT INTO CFDIAduana_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Field1, getdate(), getdate(), Field4, '{0}', '{1}' as Field2, Field5 as Field3, Field6, Field7, Field8, Field9, Field10 FROM  CFDIAduana WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''")))
                     Next
+                    sqlStr.AppendLine(String.Format("INSERT INTO CFDIAduana_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT a.Account, getdate(), getdate(), Field4, '{0}', Field1, Field2, Field3, Field4, Field5, Field6, Field7 FROM  CFDIAduana as a LEFT JOIN CFDI_Aduana as b On a.Field1=b.ClaveU WHERE b.ClaveU is null", Me.m_BookName))
                     ' Removes rows whose ClaveU is gone from CFDI_Aduana.
                     sqlStr.AppendLine(String.Format("DELETE FROM CFDIAduana WHERE account in(SELECT Account FROM CFDIAduana as a LEFT JOIN CFDI_Aduana as b On a.Field1=b.ClaveU WHERE b.ClaveU is null)", Me.m_BookName))
-                    sqlStr.AppendLine("DELETE FROM cceMotivoTraslado WHERE Account in(SELECT Account_Item FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null) AND (Field5 <> 'd')")
-                    sqlStr.AppendLine(String.Format("INSERT INTO CFDIAduana_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT a.Account, getdate(), getdate(), Field4, '{0}', Field1, Field2, Field3, Field4, Field5, Field6, Field7 FROM  CFDIAduana as a LEFT JOIN CFDI_Aduana as b On a.Field1=b.ClaveU WHERE b.ClaveU is null", Me.m_BookName))
-                    sqlStr.AppendLine(String.Format("DELETE FROM cceMotivoTraslado_Item WHERE Account in(SELECT Account_Item FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null)", Me.m_BookName))
+                    sqlStr.AppendLine(String.Format("DELETE FROM {0} WHERE Account in(SELECT Account_Item FROM {0}_Item as a LEFT JOIN {0} as b On a.Account=b.Account WHERE b.Account is null) AND (Field4 <> 'd')", Me.m_BookName))
+                    sqlStr.AppendLine(String.Format("DELETE FROM {0}_Item WHERE Account in(SELECT Account_Item FROM {0}_Item as a LEFT JOIN {0} as b On a.Account=b.Account WHERE b.Account is null)", Me.m_BookName))
                 End If
             End If
             DataAccess.SqlHelper.ExecuteNonQuery(sqlStr.ToString, Me.ConnectionString)
