@@ -45,16 +45,16 @@ Namespace DataLayer
                     ' Clears this table's dtproperties entries, matched through its sysobjects id,
                     ' before they are written again below.
                     sqlStr.AppendLine(String.Format("delete from [dtproperties] where objectid in(select id from sysobjects where name='{0}')", m_BookName))
+                    ' Tags the table with a BookName property, object type 't'. This runs once
+                    ' per call.
+                    sqlStr.AppendLine(String.Format("insert into [dtproperties](ObjectID,objectType,Property,Value) select id,'t','BookName','{0}' FROM sysobjects WHERE name='{0}'", m_BookName))
                     For Each r As DataRow In TablaClaveProdServ.Rows
-                        ' Tags the table with a BookName property, object type 't'. This runs once
-                        ' per input row.
-                        sqlStr.AppendLine(String.Format("insert into [dtproperties](ObjectID,objectType,Property,Value) select id,'t','BookName','{0}' FROM sysobjects WHERE name='{0}'", m_BookName))
                         sqlStr.AppendLine(String.Format("INSERT INTO cceMotivoTraslado_His(Account,Date1,Date2,Event,User_Id,Field1,Field2,Field3,Field4,Field5,Field6,Field7) SELECT Field1,getdate(),getdate(),Field5,'{0}','{1}' as Field2,'{2}' as Field3,Field4 as Field4,Field5 as Field5,Field6 as Field6,Field7 as Field7 FROM  cceMotivoTraslado WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''")))
                     Next
                     sqlStr.AppendLine(String.Format("delete from [{0}Item] WHERE [Account_Item] in(Select Account_Item FROM [{0}] as a LEFT JOIN [{0}Item] as b On a.Account=b.Account WHERE b.Account is null)", m_BookName))
                     sqlStr.AppendLine("DELETE FROM cceMotivoTraslado WHERE Account in(SELECT Account_Item FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null) AND (Field5 <> 'd')")
                     ' Removes header rows that have no matching item row.
-                    sqlStr.AppendLine(String.Format("delete from [{0}] WHERE [Account] in(Select Account FROM [{0}] as a LEFT JOIN [{0}Item] as b On a.Account=b.Account WHERE b.Account is null)", m_BookName))
+                    sqlStr.AppendLine(String.Format("delete from [{0}] WHERE [Account] in(Select a.Account FROM [{0}] as a LEFT JOIN [{0}Item] as b On a.Account=b.Account WHERE b.Account is null)", m_BookName))
                     sqlStr.AppendLine(String.Format("DELETE FROM cceMotivoTraslado_Item WHERE Account in(SELECT Account_Item FROM cceMotivoTraslado_Item as a LEFT JOIN cceMotivoTraslado as b On a.Account=b.Account WHERE b.Account is null)", m_BookName))
                 End If
             End If
