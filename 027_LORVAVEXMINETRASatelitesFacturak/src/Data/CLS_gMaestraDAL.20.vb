@@ -350,8 +350,8 @@ Partial Public Class CLS_gMaestraDAL
                                                 End If
                                             End If
 
+                                            _impCpos.Add(_impCpo)
                                         End If
-                                        _impCpos.Add(_impCpo)
                                         _Pago.Impuestos = _impCpos
                                     Next
                                 End If
