@@ -92,7 +92,7 @@ Namespace DataLayer
                 Call SqlHelper.ExecuteNonQuery(Query, ConnectionString)
                 Return 0
             Catch ex As Exception
-                Return 0
+                Throw ex
             End Try
         End Function
 
@@ -160,7 +160,7 @@ Namespace DataLayer
                 End If
 
             Catch ex As Exception
-                Return 0
+                Throw ex
             End Try
         End Function
 
