@@ -23,7 +23,7 @@ Namespace DataLayer
                         End If
                     Next
                     Eliminado = Eliminado + 1
-                    If Eliminado = dt.Rows.Count - 1 Then Exit For
+                    If Eliminado >= dt.Rows.Count Then Exit For
                 Next
 
                 For Each DrPagos As DataRow In dtPagos.Rows
@@ -232,7 +232,7 @@ Namespace DataLayer
 
             Catch ex As Exception
 
-                Return 0
+                Throw ex
 
             End Try
 
