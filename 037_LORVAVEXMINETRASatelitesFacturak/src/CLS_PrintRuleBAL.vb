@@ -45,7 +45,7 @@ Public Class CLS_PrintRuleBAL
 
     Public Function GetPrintRulesTable() As DataTable
         Try
-            m_PrintRuleDAO = New CLS_PrintRuleDAO
+            m_PrintRuleDAO = New CLS_PrintRuleDAO With {.ConnectionString = m_PrintRuleDAO.ConnectionString}
             Return m_PrintRuleDAO.GetPrintRuleTable
         Catch ex As Exception
             Throw ex
