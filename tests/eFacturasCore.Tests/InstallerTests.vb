@@ -77,6 +77,17 @@ Public Class InstallerTests
             Project.Scalar(String.Format("DELETE FROM [{0}] WHERE Num_Doc = 900", Series))
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ThePaymentsWizardsPrintFormatIsStoredOnce()
+        ' The installer's step for the payments' reception wizard, after its print templates' columns step, run twice:
+        ' the second run finds the first's template.
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.CLS_PrintTemplateBAL().AlterTableFieldTemplate()
+        Dim Payments As New LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Complementos.CLS_RecepcionPagosBAL()
+        Dim Id As Integer = Payments.GetOrCreateDefaultFormatPrint()
+        Assert.True(Id > 0)
+        Assert.Equal(Id, Payments.GetOrCreateDefaultFormatPrint())
+    End Sub
 End Class
 
 ''' <summary>
