@@ -86,7 +86,7 @@ Partial Public Class CLS_OperacionDAO
             lstFieldValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), FieldType.Int))
             lstFieldValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), FieldType.Int))
 
-            Return UpdateinBook(OperacionInfo.BookId, lstFieldValues, Nothing, OperacionInfo.Id)
+            Return UpdateinBook(OperacionInfo.BookId, lstFieldValues, Nothing, OperacionInfo.Id, Transaction)
         Catch ex As Exception
             Throw ex
         End Try
