@@ -311,7 +311,7 @@ Namespace DataLayer
                                        oBookInfo.HeaderTableName,
                                        "deDescuento")
 
-                SqlHelper.ExecuteNonQuery(sqlcmd, CONFIG.SystemConnectionString)
+                Return SqlHelper.ExecuteNonQuery(sqlcmd, CONFIG.SystemConnectionString)
 
             Catch ex As Exception
                 Throw ex
@@ -340,7 +340,7 @@ Namespace DataLayer
                                        oBookInfo.HeaderTableName,
                                        "numIVA")
 
-                SqlHelper.ExecuteNonQuery(sqlcmd, CONFIG.SystemConnectionString)
+                Return SqlHelper.ExecuteNonQuery(sqlcmd, CONFIG.SystemConnectionString)
 
             Catch ex As Exception
                 Throw ex
