@@ -48,7 +48,13 @@ Public Class CLS_gRetencionesDAL
             If tblEntidad Is Nothing Then Exit Function
             If tblEntidad.Rows.Count > 0 Then
                 Dim row = tblEntidad.Rows(0)
-                Return GetEntityObjects(row)
+                Dim previo As String = Me.ConnectionString
+                Me.ConnectionString = conn
+                Try
+                    Return GetEntityObjects(row)
+                Finally
+                    Me.ConnectionString = previo
+                End Try
             End If
             Return Nothing
         Catch ex As Exception
