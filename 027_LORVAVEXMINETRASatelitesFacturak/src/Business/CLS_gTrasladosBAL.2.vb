@@ -20,11 +20,7 @@ Namespace Business
 
         ''' <summary>The first tax of the book that the filter (a WHERE condition of the caller) finds, on the connection given.</summary>
         Public Function GetEntityObjects(ByVal Filtro As String, ByVal conn As String) As Entity.CLS_gTrasladosInfo
-            Dim TableName As String = CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(CLS_gTrasladosDAL.m_BookName, conn)
-            If String.IsNullOrEmpty(TableName) Then Return Nothing
-            Dim Table As DataTable = EVRERA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE {1}", TableName, Filtro), conn)
-            If Table Is Nothing OrElse Table.Rows.Count = 0 Then Return Nothing
-            Return dq.GetEntityObjects(Table.Rows(0))
+            Return dq.GetEntityObjects(Filtro, conn)
         End Function
 
     End Class
