@@ -353,7 +353,7 @@ Namespace Data
                 billHandler.ConnectionString = Me.m_ConnectionString
                 Me.g_HeaderTableName = billHandler.GetHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(Me.g_HeaderTableName) Then
-                    Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE Id = {1}", Me.g_HeaderTableName, Id), ConnectionString, 0)
+                    Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE Id = {1}; SELECT @@ROWCOUNT", Me.g_HeaderTableName, Id), ConnectionString, 0)
                 End If
             Catch ex As Exception
                 Throw New Exception(ex.Message)
@@ -371,7 +371,7 @@ Namespace Data
                 billHandler.ConnectionString = Me.m_ConnectionString
                 Me.g_HeaderTableName = billHandler.GetHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(Me.g_HeaderTableName) Then
-                    Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE {3} = {1} AND {4}={2}", Me.g_HeaderTableName, gMaestraId, GroupNameId, FieldName.gMaestraId, FieldName.GruposNombreId), ConnectionString, 0)
+                    Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE {3} = {1} AND {4}={2}; SELECT @@ROWCOUNT", Me.g_HeaderTableName, gMaestraId, GroupNameId, FieldName.gMaestraId, FieldName.GruposNombreId), ConnectionString, 0)
                 End If
             Catch
             End Try
@@ -390,7 +390,7 @@ Namespace Data
                 ' database, not Me.ConnectionString.
                 Me.g_HeaderTableName = billHandler.GetHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(Me.g_HeaderTableName) Then
-                    Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE {1} = {2}", Me.g_HeaderTableName, FieldName.GruposNombreId, GroupNameId), conn, 0)
+                    Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("DELETE {0} WHERE {1} = {2}; SELECT @@ROWCOUNT", Me.g_HeaderTableName, FieldName.GruposNombreId, GroupNameId), conn, 0)
                 End If
             Catch
             End Try
