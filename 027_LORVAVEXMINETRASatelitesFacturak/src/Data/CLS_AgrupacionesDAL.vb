@@ -405,7 +405,7 @@ Public Class CLS_AgrupacionesDAL
             Me.strHeaderTableName = oMaestraDAL.GetHeaderTableName(Me.BookName)
 
             If Not String.IsNullOrEmpty(Me.strHeaderTableName) Then
-                Return SqlHelper.ExecuteScalar(String.Format("Delete From {0} Where Id = {1}", Me.strHeaderTableName, Id), Me.ConnectionString, 0)
+                Return SqlHelper.ExecuteScalar(String.Format("Delete From {0} Where Id = {1}; SELECT @@ROWCOUNT", Me.strHeaderTableName, Id), Me.ConnectionString, 0)
             Else
                 ' In a function returning Integer, Nothing becomes 0, so a missing table cannot be
                 ' told apart from a zero result.
