@@ -159,3 +159,29 @@ Public Class GuardataXmlImportTests
         End Try
     End Sub
 End Class
+
+''' <summary>
+''' Guardata's list of the vouchers stamped between two dates (CLS_gMaestraDAL.GetEntityObjectsbyFechas2), with the origins
+''' written as its business layer and AuditaNET's window pass them (unquoted, comma-separated): only those origins are listed.
+''' </summary>
+Public Class GuardataDateListTests
+    Implements IClassFixture(Of GuardataProject)
+
+    Public Sub New(ByVal Project As GuardataProject)
+    End Sub
+
+    <Fact>
+    Public Sub OnlyTheVouchersOfTheOriginAskedForAreListed()
+        Dim Fields As New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames
+        For Each Voucher As String() In {New String() {"6F1A2B3C-0000-4000-8000-000000000651", "Clientes"}, New String() {"6F1A2B3C-0000-4000-8000-000000000652", "Recibos de Nómina"}}
+            LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.Data.CLS_gMaestraDAL.m_BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues(Fields.uuid, Voucher(0)),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues(Fields.Origen, Voucher(1)),
+                New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues(Fields.FechaTimbrado, New Date(2018, 3, 5), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date)})
+        Next
+
+        Dim Listed = New LORVAVEX.MINETRA.Satelites.Facturak.Data.CLS_gMaestraDAL().GetEntityObjectsbyFechas2(New Date(2017, 12, 1), New Date(2018, 3, 31), Fields, "Recibos de Nómina")
+
+        Assert.Equal("6F1A2B3C-0000-4000-8000-000000000652", Assert.Single(Listed).uuid)
+    End Sub
+End Class
