@@ -49,7 +49,7 @@ Namespace DataLayer
                         ' New rows get 'i' in Field5, and that value becomes the history Event.
                         ' Appending "" turns a Nothing Iniciales into an empty string before
                         ' Replace is called.
-                        sqlStr.AppendLine(String.Format("INSERT INTO cceMotivoTraslado_His(Account,Date1,Date2,Event,User_Id,Field1,Field2,Field3,Field4,Field5,Field6,Field7) SELECT Field1,getdate(),getdate(),Field5,'{0}','{1}' as Field2,'{2}' as Field3,Field4 as Field4,Field5 as Field5,Field6 as Field6,Field7 as Field7 FROM  cceMotivoTraslado WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''")))
+                        sqlStr.AppendLine(String.Format("INSERT INTO cceMotivoTraslado_His(Account,Date1,Date2,Event,User_Id,Field1,Field2,Field3,Field4,Field5,Field6,Field7) SELECT Field1,getdate(),getdate(),Field5,'{0}',Field1,'{1}' as Field2,'{2}' as Field3,Field4 as Field4,Field5 as Field5,Field6 as Field6,Field7 as Field7 FROM  cceMotivoTraslado WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''")))
                     Next
                     ' Removes book rows whose key is gone from the source catalog. It runs before
                     ' the item steps, so items orphaned here are handled in the same batch.
