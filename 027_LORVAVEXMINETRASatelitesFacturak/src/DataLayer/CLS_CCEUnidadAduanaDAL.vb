@@ -49,7 +49,7 @@ Namespace DataLayer
                         sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana(Field1, Date1, Date2, Field5, Field2, Field3) SELECT ClaveU, getdate(), getdate(), 'i', '{0}', Descripcion FROM CFDI_Aduana WHERE ClaveU='{1}'", Me.m_BookName, r(0).ToString.Replace("'", "''")))
                         ' Appending "" makes a Nothing Iniciales an empty string before Replace is
                         ' called.
-                        sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Field1, getdate(), getdate(), Field5, '{0}', '{1}' as Field2, '{2}' as Field3, Field4, Field5, Field6, Field7 FROM  cceUnidadAduana WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''")))
+                        sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana_His(Account, Date1, Date2, Event, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Field1, getdate(), getdate(), Field5, '{0}', Field1, '{1}' as Field2, '{2}' as Field3, Field4, Field5, Field6, Field7 FROM  cceUnidadAduana WHERE Field1='{1}'", (PROCNASA.GLOBAL.gUsuario.Iniciales & "").Replace("'", "''"), r(0).ToString.Replace("'", "''"), r(1).ToString.Replace("'", "''")))
                     Next
                     ' Removes rows whose ClaveU is gone from CFDI_Aduana. It runs first so items
                     ' orphaned here are handled in the same batch.
@@ -57,7 +57,7 @@ Namespace DataLayer
                     sqlStr.AppendLine("DELETE FROM cceUnidadAduana WHERE Account in(SELECT Account_Item FROM cceUnidadAduana_Item as a LEFT JOIN cceUnidadAduana as b On a.Account=b.Account WHERE b.Account is null) AND (Field5 <> 'd')")
                     ' Archives orphaned items before the next statement deletes them. Swapping the
                     ' two loses that history.
-                    sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana_Item_His(Account_Item, Date1, Date2, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT Account_Item, getdate(), getdate(), '{0}', Field1, Field2, Field3, Field4, Field5, Field6, Field7 FROM cceUnidadAduana_Item as a LEFT JOIN cceUnidadAduana as b On a.Account=b.Account WHERE b.Account is null AND (Field5 <> 'd')", Me.m_BookName))
+                    sqlStr.AppendLine(String.Format("INSERT INTO cceUnidadAduana_Item_His(Account_Item, Date1, Date2, User_Id, Field1, Field2, Field3, Field4, Field5, Field6, Field7) SELECT a.Account_Item, getdate(), getdate(), '{0}', a.Field1, a.Field2, a.Field3, a.Field4, a.Field5, a.Field6, a.Field7 FROM cceUnidadAduana_Item as a LEFT JOIN cceUnidadAduana as b On a.Account=b.Account WHERE b.Account is null AND (a.Field5 <> 'd')", Me.m_BookName))
                     sqlStr.AppendLine(String.Format("DELETE FROM cceUnidadAduana_Item WHERE Account in(SELECT Account_Item FROM cceUnidadAduana_Item as a LEFT JOIN cceUnidadAduana as b On a.Account=b.Account WHERE b.Account is null)", Me.m_BookName))
                 End If
             End If
