@@ -185,3 +185,27 @@ Public Class GuardataDateListTests
         Assert.Equal("6F1A2B3C-0000-4000-8000-000000000652", Assert.Single(Listed).uuid)
     End Sub
 End Class
+
+''' <summary>
+''' Guardata's groupings (CLS_AgrupacionesBAL.Save), as its print-format window saves them: each through a new
+''' instance that has read nothing before, first the new grouping and then its print format.
+''' </summary>
+Public Class GuardataGroupingsTests
+    Implements IClassFixture(Of GuardataProject)
+
+    Public Sub New(ByVal Project As GuardataProject)
+    End Sub
+
+    <Fact>
+    Public Sub AGroupingAndItsPrintFormatAreStored()
+        Dim Grouping As New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_AgrupacionesInfo With {.Nombre = "Viaticos", .Origen = "Clientes", .TipoComprobante = "Ingreso"}
+        Grouping.Id = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL().Save(Grouping)
+        Grouping.PrintFormaName = "Viaticos.rpt"
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL().Save(Grouping)
+
+        Dim Stored = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_AgrupacionesBAL().GetEntityObjects(Grouping.Id)
+        Assert.NotNull(Stored)
+        Assert.Equal("Viaticos", Stored.Nombre)
+        Assert.Equal("Viaticos.rpt", Stored.PrintFormaName)
+    End Sub
+End Class
