@@ -209,3 +209,27 @@ Public Class GuardataGroupingsTests
         Assert.Equal("Viaticos.rpt", Stored.PrintFormaName)
     End Sub
 End Class
+
+''' <summary>
+''' The month's list of gMaestra's documents (CLS_gMaestraBAL.GetDTbyMesAño, AuditaNET's balances window):
+''' the month's documents of the origins asked for, the cancelled left out when so asked.
+''' </summary>
+Public Class GuardataMonthListTests
+    Implements IClassFixture(Of GuardataProject)
+
+    Public Sub New(ByVal Project As GuardataProject)
+    End Sub
+
+    <Fact>
+    Public Sub TheMonthsDocumentsAreListedWithoutTheCancelled()
+        Dim Table As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
+        For Each Document In {(91, "6F1A2B3C-0000-4000-8000-000000000091", 0), (92, "6F1A2B3C-0000-4000-8000-000000000092", 1)}
+            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, Mes, Anio, Origen, TipoComprobante, UUID, Cancelado) VALUES ({1}, {1}, 'Marzo', 2018, 'Clientes', 'I', '{2}', {3})",
+                                                                               Table, Document.Item1, Document.Item2, Document.Item3), [GLOBAL].CONFIG.SystemConnectionString)
+        Next
+
+        Dim Listed As DataTable = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL().GetDTbyMesAño("Marzo", 2018, False, New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames(), "'Clientes'")
+
+        Assert.Equal("6F1A2B3C-0000-4000-8000-000000000091", CStr(Assert.Single(Listed.Rows.Cast(Of DataRow)())("uuid")))
+    End Sub
+End Class
