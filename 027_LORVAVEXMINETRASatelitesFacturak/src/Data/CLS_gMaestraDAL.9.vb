@@ -155,7 +155,7 @@ Partial Public Class CLS_gMaestraDAL
 					Dim FieldValues As New List(Of CLS_FieldValues)
 					' CStr formats dates and decimals with the current culture, so the text handed
 					' on follows the thread's date format and decimal separator.
-					FieldValues.Add(New CLS_FieldValues(FieldName.FechaTimbrado, CStr(.FechaTimbrado), ModEnums.FieldType.DateTime))
+					If .FechaTimbrado > New Date(1901, 1, 1) Then FieldValues.Add(New CLS_FieldValues(FieldName.FechaTimbrado, CStr(.FechaTimbrado), ModEnums.FieldType.DateTime))
 					FieldValues.Add(New CLS_FieldValues(FieldName.Folio, .Folio, ModEnums.FieldType.Varchar))
 					FieldValues.Add(New CLS_FieldValues(FieldName.IVA, CStr(.Iva), ModEnums.FieldType.Decimal))
 					FieldValues.Add(New CLS_FieldValues(FieldName.Origen, .Origen, ModEnums.FieldType.Varchar))
