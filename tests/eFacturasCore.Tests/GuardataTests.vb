@@ -211,10 +211,11 @@ Public Class GuardataGroupingsTests
 End Class
 
 ''' <summary>
-''' The month's list of gMaestra's documents (CLS_gMaestraBAL.GetDTbyMesAño, AuditaNET's balances window):
-''' the month's documents of the origins asked for, the cancelled left out when so asked.
+''' gMaestra's documents as AuditaNET's windows read them: the month's list (CLS_gMaestraBAL.GetDTbyMesAño,
+''' the balances window), the month's documents of the origins asked for, the cancelled left out when so asked;
+''' a document's cancellation receipt (GetAcuseCancelado), none for a document never cancelled.
 ''' </summary>
-Public Class GuardataMonthListTests
+Public Class GuardataMasterBookTests
     Implements IClassFixture(Of GuardataProject)
 
     Public Sub New(ByVal Project As GuardataProject)
@@ -231,5 +232,13 @@ Public Class GuardataMonthListTests
         Dim Listed As DataTable = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL().GetDTbyMesAño("Marzo", 2018, False, New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo.FieldNames(), "'Clientes'")
 
         Assert.Equal("6F1A2B3C-0000-4000-8000-000000000091", CStr(Assert.Single(Listed.Rows.Cast(Of DataRow)())("uuid")))
+    End Sub
+
+    <Fact>
+    Public Sub ADocumentNeverCancelledHasNoCancellationReceipt()
+        Dim Table As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("INSERT INTO [{0}] (Num_Doc, CVE_ENC, UUID) VALUES (93, 93, '6F1A2B3C-0000-4000-8000-000000000093')", Table), [GLOBAL].CONFIG.SystemConnectionString)
+
+        Assert.Equal(String.Empty, New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL().GetAcuseCancelado("6F1A2B3C-0000-4000-8000-000000000093"))
     End Sub
 End Class
