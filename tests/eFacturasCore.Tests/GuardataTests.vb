@@ -242,3 +242,31 @@ Public Class GuardataMasterBookTests
         Assert.Equal(String.Empty, New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL().GetAcuseCancelado("6F1A2B3C-0000-4000-8000-000000000093"))
     End Sub
 End Class
+
+''' <summary>
+''' The status of an invoice in Guardata's books after a cancellation (CLS_gMaestraBAL.ActualizarFechaCambioEstatus,
+''' as CLS_CancelacionCFDI.CancelarEnGuardata calls it): the record keeps the date of the change.
+''' </summary>
+Public Class GuardataStatusTests
+    Implements IClassFixture(Of GuardataProject)
+
+    Public Sub New(ByVal Project As GuardataProject)
+    End Sub
+
+    <Fact>
+    Public Sub ACancelledInvoiceKeepsTheDateOfTheChange()
+        Dim Table As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
+        Using Connection As New SqlClient.SqlConnection([GLOBAL].CONFIG.SystemConnectionString),
+              Insert As New SqlClient.SqlCommand("INSERT INTO " & Table & " (Num_Doc, UUID, Cancelado, IsValid) VALUES (@Id, 'A1', 0, 1)", Connection),
+              Read As New SqlClient.SqlCommand("SELECT FechaCambioEstatus FROM " & Table & " WHERE Num_Doc = @Id", Connection)
+            Insert.Parameters.AddWithValue("@Id", 9)
+            Read.Parameters.AddWithValue("@Id", 9)
+            Connection.Open()
+            Insert.ExecuteNonQuery()
+
+            Call New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_gMaestraBAL().ActualizarFechaCambioEstatus(New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo With {.ID = 9, .Cancelado = True, .Informacion = "Cancelado", .IsValid = True})
+
+            Assert.Equal(DateTime.Today, Assert.IsType(Of DateTime)(Read.ExecuteScalar()).Date)
+        End Using
+    End Sub
+End Class
