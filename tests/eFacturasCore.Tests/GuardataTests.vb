@@ -158,6 +158,25 @@ Public Class GuardataXmlImportTests
             File.Delete(Xml)
         End Try
     End Sub
+
+    ''' <summary>The foreign-trade complement of an export invoice gives its issuer's CURP and its receiver's tax id, which carry no address.</summary>
+    <Fact>
+    Public Sub TheForeignTradeIssuerAndReceiverAreRead()
+        Dim Xml As String = Path.Combine(Path.GetTempPath(), "efc_" & Guid.NewGuid().ToString("N") & ".xml")
+        File.WriteAllText(Xml, "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:cce11=""http://www.sat.gob.mx/ComercioExterior11"" Version=""3.3"" Fecha=""2018-03-01T10:00:00"" SubTotal=""100.00"" Total=""100.00"" TipoDeComprobante=""I"">" &
+            "<cfdi:Emisor Rfc=""AAA010101AAA"" Nombre=""Exportadora""/><cfdi:Receptor Rfc=""XEXX010101000"" UsoCFDI=""P01""/>" &
+            "<cfdi:Complemento><cce11:ComercioExterior Version=""1.1"" TipoOperacion=""2"" Incoterm=""FOB"">" &
+            "<cce11:Emisor Curp=""AAAA010101HDFRRN09""/><cce11:Receptor NumRegIdTrib=""123456789""/></cce11:ComercioExterior></cfdi:Complemento>" &
+            "</cfdi:Comprobante>")
+        Try
+            Dim ComercioExterior = New LORVAVEX.MINETRA.Satelites.Facturak.Data.CLS_gMaestraDAL().GetComercioExterior(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(Xml))
+            Assert.Equal("AAAA010101HDFRRN09", ComercioExterior(0).Emisor.Curp)
+            Assert.Equal("123456789", ComercioExterior(0).Receptor.NumRegIdTrib)
+        Finally
+            File.Delete(Xml)
+        End Try
+    End Sub
 End Class
 
 ''' <summary>
