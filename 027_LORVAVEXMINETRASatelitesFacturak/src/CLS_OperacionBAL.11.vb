@@ -257,7 +257,7 @@ Partial Public Class CLS_OperacionBAL
     Public Function SaveOperacion(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionInfo As CLS_OperacionInfo) As Int32
         Dim nResult As Int32
         Try
-            m_OperacionDAO = New CLS_OperacionDAO
+            m_OperacionDAO = New CLS_OperacionDAO With {.ConnectionString = ConnectionString}
             ' OperacionExists also sets OperacionInfo.Id, to the stored Id or 0, which the update
             ' or insert then uses.
             If Me.OperacionExists(SerieInfo, OperacionInfo) Then
@@ -275,7 +275,7 @@ Partial Public Class CLS_OperacionBAL
     Private Function OperacionExists(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionInfo As CLS_OperacionInfo) As Boolean
         Try
             Dim oOperacionInfo As CLS_OperacionInfo
-            m_OperacionDAO = New CLS_OperacionDAO
+            m_OperacionDAO = New CLS_OperacionDAO With {.ConnectionString = ConnectionString}
             oOperacionInfo = m_OperacionDAO.GetOperacionBySerieFolio(SerieInfo, OperacionInfo)
 
             If Not oOperacionInfo Is Nothing Then
