@@ -384,9 +384,7 @@ Partial Public Class CLS_OperacionBAL
                             .amountTotalAmount = OperacionInfo.TotalImporte
                             .specialServicesTypeOfTotalAllowanceCharge = tbl.Rows(0)("SSType").ToString
 
-                            ' In this branch the allowance amount is the operation Subtotal. The
-                            ' other branches take ExtraNumerico10 or DescuentoImporte.
-                            .amountOfTotalAllowanceCharge = OperacionInfo.Subtotal
+                            .amountOfTotalAllowanceCharge = OperacionInfo.DescuentoImporte
                         End With
                     Else
 
@@ -469,7 +467,7 @@ Partial Public Class CLS_OperacionBAL
                             .amountTotalAmount = OperacionInfo.TotalImporte
                             .specialServicesTypeOfTotalAllowanceCharge = tbl.Rows(0)("SSType").ToString
 
-                            .amountOfTotalAllowanceCharge = OperacionInfo.Subtotal
+                            .amountOfTotalAllowanceCharge = OperacionInfo.DescuentoImporte
                         End With
                     Else
 
