@@ -51,10 +51,9 @@ Partial Public Class CLS_OperacionBAL
                     .SubTotal += (oNomina.TotalPercepciones + oNomina.TotalOtrosPagos)
                 Next
 
-                ' Only the first payroll entry's Total is compared, but against the net of all
-                ' entries. With two entries each totalling 100 the net is 200, so it throws. An
-                ' empty list throws on the index and surfaces through the catch below.
-                Dim Total As Decimal = Math.Round(ListaNomina(0).Total, 2)
+                ' The summed Total of all payroll entries is compared against the net of all
+                ' entries.
+                Dim Total As Decimal = Math.Round(ListaNomina.Sum(Function(n) n.Total), 2)
                 Dim SubTotal As Decimal = Math.Round(.SubTotal - .Descuento, 2)
                 If Total <> SubTotal Then
                     Throw New Exception("El atributo Total no coincide")
@@ -163,12 +162,12 @@ Partial Public Class CLS_OperacionBAL
                 For Each oNomina In ListaNomina
                     .SubTotal += (oNomina.TotalPercepciones + oNomina.TotalOtrosPagos)
                 Next
-                Dim Total = ListaNomina(0).Total
+                Dim Total = ListaNomina.Sum(Function(n) n.Total)
                 Dim SubTotal = .SubTotal - .Descuento
                 ' Here the comparison is exact, with no rounding to two decimals, so any
                 ' difference in the third decimal place throws. The message carries the summed
                 ' perceptions and deductions to help trace the mismatch.
-                If ListaNomina(0).Total <> (.SubTotal - .Descuento) Then
+                If Total <> (.SubTotal - .Descuento) Then
                     Throw New Exception("El atributo Total no coincide (Percepciones : " & .SubTotal & "   Deducciones : " & .Descuento & ")")
                 Else
                     .Total = .SubTotal - .Descuento
