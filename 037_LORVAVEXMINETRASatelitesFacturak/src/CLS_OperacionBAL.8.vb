@@ -11,8 +11,8 @@ Partial Public Class CLS_OperacionBAL
 #Region "CFD"
 
     ''' <summary>
-    ''' Looks up the addenda by the receptor's RFC and merges it into CfdInfo. The return value
-    ''' is always Nothing.
+    ''' Looks up the addenda by the receptor's RFC and merges it into CfdInfo. Returns the addenda
+    ''' that was applied, or Nothing.
     ''' </summary>
     Private Function GetAddendaToCfd(ByVal CfdInfo As CFDLib.Entities.CfdEntity,
                                      ByVal OperacionInfo As CLS_OperacionInfo) As CLS_AddendaInfo
@@ -21,12 +21,12 @@ Partial Public Class CLS_OperacionBAL
             Dim AddendaInfo As New CLS_AddendaInfo With {
                 .Rfc = OperacionInfo.Receptor.Rfc
             }
-            Dim AddendaBAL As New CLS_AddendaBAL
+            Dim AddendaBAL As New CLS_AddendaBAL With {.ConnectionString = ConnectionString}
             AddendaInfo = AddendaBAL.GetAddenda(AddendaInfo)
 
             ' CfdInfo is a CfdEntity, so this resolves to the public three-argument overload,
             ' not to this method.
-            GetAddendaToCfd(CfdInfo, OperacionInfo, AddendaInfo)
+            AddendaToCfd = GetAddendaToCfd(CfdInfo, OperacionInfo, AddendaInfo)
 
         Catch ex As Exception
             Throw ex
