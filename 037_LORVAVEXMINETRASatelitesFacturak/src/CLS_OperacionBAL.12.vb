@@ -36,9 +36,8 @@ Partial Public Class CLS_OperacionBAL
 					' template must spell placeholders as, for example, [Cfd.foo] for a property
 					' Foo.
 					var = String.Format("[{0}.{1}]", "Cfd", prop.Name.ToLower)
-					' Every readable property must be non-null here, because ToString on Nothing
-					' throws and aborts the fill.
-					val = prop.GetValue(CfdInfo, Nothing).ToString()
+					' A readable property whose value is Nothing is replaced by an empty string.
+					val = Convert.ToString(prop.GetValue(CfdInfo, Nothing))
 					tempAddenda = tempAddenda.Replace(var, val)
 				End If
 			Next
@@ -111,9 +110,8 @@ Partial Public Class CLS_OperacionBAL
 
 			Dim id0, ie0, is0, ie1 As Integer
 			Dim detailRars, detailAux, detailTemp As String
-			' InStr is 1-based and returns 0 when the tag is missing, so the template must contain
-			' both <DETAILS> and </DETAILS>. Otherwise id0 becomes -1 and Substring or Remove
-			' throws.
+			' InStr is 1-based and returns 0 when the tag is missing. Without both <DETAILS> and
+			' </DETAILS> in order the detail block is skipped.
 			id0 = InStr(tempAddenda, "<DETAILS>") - 1
 			' This is one past the 0-based end of "</DETAILS>". With the tag at index 100, ie0 is
 			' 111, so the Remove below also drops the one character after the closing tag.
@@ -124,6 +122,7 @@ Partial Public Class CLS_OperacionBAL
 			' This is the 0-based start of "</DETAILS>", so the repeated block ends just before
 			' it.
 			ie1 = InStr(tempAddenda, "</DETAILS>") - 1
+			If id0 >= 0 AndAlso ie1 >= is0 Then
 			detailRars = tempAddenda.Substring(is0, ie1 - is0)
 
 			detailAux = detailRars
@@ -144,6 +143,7 @@ Partial Public Class CLS_OperacionBAL
 			' The section from the opening tag through one character past the closing tag is
 			' replaced by the expanded rows, inserted at the same position.
 			tempAddenda = tempAddenda.Remove(id0, ie0 - id0).Insert(id0, detailTemp)
+			End If
 			' The caller's AddendaInfo receives the trimmed text, while the return value is
 			' untrimmed.
 			AddendaInfo.Addenda = tempAddenda.Trim
