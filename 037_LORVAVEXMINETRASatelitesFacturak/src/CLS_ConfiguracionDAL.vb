@@ -159,8 +159,7 @@ Public Class CLS_ConfiguracionDAL : Inherits CLS_BaseDataObject
                     'Datos del Servicio de Windows
                     Dim strAutoStart = drRow("AutoIniciar").ToString.ToUpper.Trim
                     .AutoStart = IIf(strAutoStart = "SI", True, False)
-                    ' Attemps is not read in this method, so it keeps the initial value of a new
-                    ' CLS_ConfiguracionInfo.
+                    .Attemps = IIf(Not IsDBNull(drRow("Attemps")), drRow("Attemps"), 1)
                     .InterfaseType = IIf(Not IsDBNull(drRow("InterfaseType")), drRow("InterfaseType"), 0)
 
                     'Leer Datos de Proceso de Importacion
@@ -257,6 +256,9 @@ Public Class CLS_ConfiguracionDAL : Inherits CLS_BaseDataObject
                                                       CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CTString))
                     lstFields.Add(New CLS_FieldValues("Impresora",
                                                       .PrinterNameFacturas,
+                                                      CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CTString))
+                    lstFields.Add(New CLS_FieldValues("ImpresoraAux",
+                                                      .PrinterNameFacturasAux,
                                                       CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CTString))
                     lstFields.Add(New CLS_FieldValues("ImpresoraNC",
                                                       .PrinterNameNotas,
@@ -376,6 +378,9 @@ Public Class CLS_ConfiguracionDAL : Inherits CLS_BaseDataObject
                                                       CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CTString))
                     lstFields.Add(New CLS_FieldValues("Impresora",
                                                       .PrinterNameFacturas,
+                                                      CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CTString))
+                    lstFields.Add(New CLS_FieldValues("ImpresoraAux",
+                                                      .PrinterNameFacturasAux,
                                                       CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.CTString))
                     lstFields.Add(New CLS_FieldValues("ImpresoraNC",
                                                       .PrinterNameNotas,
