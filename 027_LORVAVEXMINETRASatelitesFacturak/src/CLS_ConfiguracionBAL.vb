@@ -53,6 +53,7 @@ Public Class CLS_ConfiguracionBAL
             ("NoCopiasNC", "NoCopiasNC", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
             ("DirSalida", "DirSalida", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
             ("Impresora", "Impresora", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
+            ("ImpresoraAux", "ImpresoraAux", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
             ("ImpresoraNC", "ImpresoraNC", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
             ("DirTemporal", "DirTemporal", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
             ("ImpresionAutoPagos", "ImpresionAutoPagos", CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.TYPE_String, 250, False),
