@@ -88,6 +88,19 @@ Public Class InstallerTests
         Assert.True(Id > 0)
         Assert.Equal(Id, Payments.GetOrCreateDefaultFormatPrint())
     End Sub
+
+    <Fact>
+    Public Sub TheFormsSearchMethodIsReadFromItsDefaultRecord()
+        ' The forms' configuration book of ValidaNET's installer, with the search method record its default values hold (by year and month, 0).
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion().VerifyStruct(New List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure) From {
+            New LORVAVEX.MINETRA.Satelites.Facturak.CLS_Configurar_Formulario_BAL().GetConf_FormularioBookStructure("ValidaNET")}, Nothing)
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.CLS_Configurar_Formulario_BAL.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Componente", "0", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Formulario", "SearchMothXYear", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Tipo", "ActualMEtodoBusqueda", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.String),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Estatus", 1, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Booleano)})
+        Assert.Equal("0", New LORVAVEX.MINETRA.Satelites.Facturak.CLS_Configurar_Formulario_BAL().MetodoBusquedaActual("SearchMothXYear"))
+    End Sub
 End Class
 
 ''' <summary>
