@@ -168,8 +168,8 @@ Public Class CLS_Configurar_Formulario_DAL
     End Function
 
     ''' <summary>
-    ''' Returns String.Empty when no search-method row for this formulario has Estatus 1, and throws when the
-    ''' book has no table.
+    ''' Returns String.Empty when no search-method row for this formulario has Estatus 1, and
+    ''' throws when the book has no table.
     ''' </summary>
     Public Function MetodoBusquedaActual(Formulario As String) As String
         Dim result As String = Nothing
