@@ -342,8 +342,8 @@ Public Class CLS_AgrupacionesDAL
                     oMaestraDAL.ConnectionString = Me._connectionString
                     Me.strHeaderTableName = oMaestraDAL.GetHeaderTableName(Me.BookName)
 
-                    ' Resolves strHeaderTableName for the book first. The
-                    ' value itself is not used here, because InsertinBook is given the book name.
+                    ' strHeaderTableName is resolved for the book first. The value itself is not
+                    ' used here, because InsertinBook is given the book name.
                     If Not String.IsNullOrWhiteSpace(Me.strHeaderTableName) Then
                         ' The returned id comes from InsertinBook and is not read back from this
                         ' table.
