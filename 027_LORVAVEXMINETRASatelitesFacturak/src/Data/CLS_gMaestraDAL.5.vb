@@ -178,8 +178,9 @@ Partial Public Class CLS_gMaestraDAL
                 ' XML is the last column and has no trailing comma. The FROM clause follows it
                 ' directly.
                 vSql.AppendLine(String.Format("{0}", FieldName.XML))
-                ' The business layer passes the origins unquoted ("Clientes,Proveedores,Recibos de Nómina"):
-                ' each one is quoted here, so that BuildLiteralList keeps the spaces inside its name.
+                ' The business layer passes the origins unquoted, as in
+                ' "Clientes,Proveedores,Recibos de Nómina". Each one is quoted here, so that
+                ' BuildLiteralList keeps the spaces inside its name.
                 If Not String.IsNullOrEmpty(Origen) AndAlso Not Origen.Contains("'") Then Origen = "'" & String.Join("','", Origen.Split(","c).Select(Function(o) o.Trim())) & "'"
                 vSql.AppendLine(String.Format("from {0} Where {1}  between '{2}' and  '{3}' and {4} IN ({5}) ", strHeaderTable, FieldName.FechaTimbrado, FechaInicial.ToString("yyyy/MM/dd"), FechaFinal.ToString("yyyy/MM/dd"), FieldName.Origen, BuildLiteralList(If(String.IsNullOrEmpty(Origen), "'Clientes','Proveedores','Recibos de Nómina'", Origen))))
 
