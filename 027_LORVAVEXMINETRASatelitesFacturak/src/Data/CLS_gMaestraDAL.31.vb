@@ -139,7 +139,8 @@ Partial Public Class CLS_gMaestraDAL
             ScriptInsertMaestra += String.Format("'{0}','{1}',{2},'{3}',", EscaparTexto(gMaestraInfo.RFCReceptor), EscaparTexto(gMaestraInfo.RazonSocialReceptor), gMaestraInfo.Total, gMaestraInfo.FechaFacturacion.ToString("yyyyMMdd HH:mm:ss")) + vbCr
             ScriptInsertMaestra += String.Format("--DATOS DE AGRUPACION") + vbCr
             ScriptInsertMaestra += String.Format("'{0}','{1}',{2},{3}", EscaparTexto(gMaestraInfo.AgrupacionId), EscaparTexto(gMaestraInfo.Observaciones1), gMaestraInfo.Descuento, gMaestraInfo.Subtotal) + vbCr
-            ' The NOT EXISTS condition is tested on the aggregated row, so no row is produced when the UUID exists.
+            ' The NOT EXISTS condition is tested on the aggregated row, so no row is produced
+            ' when the UUID exists.
             ScriptInsertMaestra += String.Format("FROM {0} HAVING NOT EXISTS(SELECT ID FROM {0} WHERE UUID = '{1}')", TablaMaestra, EscaparTexto(gMaestraInfo.uuid)) + vbCr
             ScriptInsertMaestra += "--SEGUNDA REMISION EN MAESTRA"
             ScriptInsertMaestra += vbCr
