@@ -127,8 +127,7 @@ Namespace Data
 
                 For Each row As DataRow In BooksList.Find(Function(d) d.Book = "bpa_MercanciaDescripcionEspecifica").DataContent.Rows
                     ' Each column is shifted from its own loaded value, so the order of these
-                    ' two lines does not change the value used for
-                    ' iIR_eFacIdRef.
+                    ' two lines does not change the value used for iIR_eFacIdRef.
                     row("iIR_eFacIdRef") = IdMercanciaDescripcionEspecifica + System.Convert.ToInt32(row.Item("iIR_eFacIdRef").ToString())
                     row("iPago_eFacIdRef") = IdComercioExteriorMercancia + System.Convert.ToInt32(row.Item("iPago_eFacIdRef").ToString())
                 Next
