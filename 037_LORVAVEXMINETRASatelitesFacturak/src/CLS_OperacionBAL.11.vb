@@ -222,8 +222,8 @@ Partial Public Class CLS_OperacionBAL
                         Dim cfd_33 As New CFDLib.CFD33()
                         cfdEntity = cfd_33.GeneraFacturaEx(iCert, iFolio, cfdivComprobante, LlavePrivada, nombreArchivoCFD, iConfig, MOD_General.gGeneralConfig.CFDIEnProduccion)
                 End Select
-                ' The date is taken from the comprobante built above.
                 If cfdEntity Is Nothing Then Throw New Exception("No se pudo generar [CFD] en este momento. Intente nuevamente.")
+                ' The date is taken from the comprobante built above.
                 cfdEntity.Fecha = cfdivComprobante.Fecha
 
                 ' An addenda is added only when one is given, AddendaComplemento is not 1, and
