@@ -331,7 +331,6 @@ Namespace BusinessLayer
                     DataSource.Tables("TablaAdicional5").Rows.Remove(dr)
                 End If
 
-                ComprobanteInfo.CFDXML = strCFDXMLBackup
                 dsXMLinfo.Dispose()
 
                 Return DataSource
