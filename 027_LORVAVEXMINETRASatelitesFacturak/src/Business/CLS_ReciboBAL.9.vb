@@ -227,18 +227,14 @@ Partial Public Class CLS_ReciboBAL
                                 ' saved on its own.
                                 If Transaction Is Nothing Then
                                     Nomina12BookDataset3_3.Update()
-                                    rowIndex += 1
                                 Else
                                     Nomina12BookDataset3_3.Update(Transaction)
-
-                                    rowIndex += 1
                                 End If
                                 ' One payroll key per saved 1.2 complement, read from the first
                                 ' row of its set. The caller must pass a list that is not Nothing.
                                 ListCveNomina.Add(CStr(Nomina12BookDataset3_3.HeaderTable.Rows(0)(FieldName.ClaveNomina)))
-                            Else
-                                rowIndex += 1
                             End If
+                            rowIndex += 1
                         Else
                             ' A complement whose version is not 1.2 is saved as a single summary,
                             ' and the method returns its key at once. Later complements are not
