@@ -651,19 +651,14 @@ Partial Public Class CLS_OperacionBAL
                         Else
                             serieBAL.NotifyCantidadFolios(Folio, SerieInfo, EstuderConfig)
                         End If
-
-                        If Not String.IsNullOrEmpty(ExceptionMsg) Then
-                            ' Addenda errors caught earlier are raised here, after the
-                            ' voucher is committed, so the caller gets an exception even though
-                            ' the invoice exists. Only the last addenda error survives, and when
-                            ' SaveComprobante is False the message is raised before returning.
-                            Throw (New Exception(ExceptionMsg))
-                        End If
                     End If
 
                     ' With SaveComprobante False the voucher is returned unsaved and the
                     ' transaction is never committed.
-                    If Not SaveComprobante AndAlso Not String.IsNullOrEmpty(ExceptionMsg) Then Throw New Exception(ExceptionMsg)
+                    ' Addenda errors caught earlier are raised here, after the voucher is
+                    ' committed when SaveComprobante is True, so the caller gets an exception
+                    ' even though the invoice exists. Only the last addenda error survives.
+                    If Not String.IsNullOrEmpty(ExceptionMsg) Then Throw New Exception(ExceptionMsg)
                     Return ObjectComprobante
                 Else
                     ' The provider returned no result, so the rollback in the catch below undoes
