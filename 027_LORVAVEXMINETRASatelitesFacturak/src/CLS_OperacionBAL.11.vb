@@ -185,9 +185,9 @@ Partial Public Class CLS_OperacionBAL
             ' index that Substring and Remove expect. Only the first occurrence of each marker
             ' counts, and without both markers in order the detail block is skipped.
             inicio_template = InStr(text, find_template) - 1
-            final_template = InStr(text, find_template_fin) + 21
+            final_template = InStr(text, find_template_fin) - 1 + find_template_fin.Length
 
-            ini_complemento = InStr(text, find_template) + 21
+            ini_complemento = InStr(text, find_template) - 1 + find_template.Length
             fin_complemento = InStr(text, find_template_fin) - 1
 
             If inicio_template >= 0 AndAlso fin_complemento >= ini_complemento Then
