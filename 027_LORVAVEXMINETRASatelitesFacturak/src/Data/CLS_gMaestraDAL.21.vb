@@ -128,11 +128,6 @@ Partial Public Class CLS_gMaestraDAL
                                         Case "codigopostal"
                                             Emisor.Domicilio.CodigoPostal = Atributos.Value
                                     End Select
-                                    ' The issuer is attached again here, inside the address
-                                    ' attribute loop. It is already attached after its own
-                                    ' attributes, so the Curp reaches the result even without a
-                                    ' Domicilio child.
-                                    If Emisor IsNot Nothing Then DatosComercioExterior.Emisor = Emisor
                                 Next
                             End If
                         Next
@@ -190,9 +185,6 @@ Partial Public Class CLS_gMaestraDAL
                                         Case "codigopostal"
                                             Receptor.Domicilio.CodigoPostal = Atributos.Value
                                     End Select
-                                    ' As with the issuer, the receiver is attached again here; it
-                                    ' is already attached after its own attributes.
-                                    If Receptor IsNot Nothing Then DatosComercioExterior.Receptor = Receptor
                                 Next
                             End If
                         Next
