@@ -89,9 +89,8 @@ Partial Public Class CLS_gMaestraDAL
             ' GETDATE(), the two flags become 1 or 0, and ID is inserted as is. Single quotes
             ' in Informacion are doubled so the value stays inside its literal; for example, it's
             ' becomes it''s.
-            SqlHelper.ExecuteNonQuery(String.Format("Update {0} set FechaCambioEstatus = GETDATE(), Cancelado = {2}, Informacion = '{3}', IsValid = {4} where ID = {5}",
+            SqlHelper.ExecuteNonQuery(String.Format("Update {0} set FechaCambioEstatus = GETDATE(), Cancelado = {1}, Informacion = '{2}', IsValid = {3} where ID = {4}",
                                                     StrSqlTableNameMaestra,
-                                                    If(gMaestraInfo.Cancelado, "Cancelado", "Vigente"),
                                                     If(gMaestraInfo.Cancelado, 1, 0),
                                                     Replace(gMaestraInfo.Informacion, "'", "''"),
                                                     If(gMaestraInfo.IsValid, 1, 0),
