@@ -31,15 +31,15 @@ Namespace DataLayer
 
             If (Not TablaMoneda Is Nothing) AndAlso (TablaMoneda.Rows.Count > 0) Then
                 For Each row As DataRow In TablaMoneda.Rows
-                    query.AppendLine(String.Format("INSERT INTO {0}new (IdMoneda, Descripcion) VALUES (@{0}{1}@)", row(0), tableName))
-                    query.AppendLine(String.Format("INSERT INTO {0} (IdMoneda, Descripcion) SELECT IdMoneda, Descripcion FROM {0}new", tableName))
-                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_sincronizar_monedas '{0}', '{1}', @{1}, '{2}'", [GLOBAL].gUsuario.Iniciales, row(0), row(1).ToString.Replace("'", "''")))
+                    query.AppendLine(String.Format("INSERT INTO {0}new (IdMoneda, Descripcion) VALUES (@{0}{1}@)", tableName, row(0).ToString.Replace("'", "''")))
+                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_sincronizar_monedas '{0}', '{1}', @{1}, '{2}'", [GLOBAL].gUsuario.Iniciales.Replace("'", "''"), row(0).ToString.Replace("'", "''"), row(1).ToString.Replace("'", "''")))
                 Next
 
+                query.AppendLine(String.Format("INSERT INTO {0} (IdMoneda, Descripcion) SELECT IdMoneda, Descripcion FROM {0}new", tableName))
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
                 query.AppendLine("EXEC dbo.LogIt")
-                query.AppendLine(String.Format("Reseed {0}", tableName))
-                query.AppendLine(String.Format("Reseed {0}New", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}New", tableName))
             End If
 
             DataAccess.SqlHelper.ExecuteNonQuery(query.ToString(), Me.ConnectionString)
