@@ -29,11 +29,11 @@ Namespace DataLayer
 
             If (Not TablaNumPedimentoAduana Is Nothing) AndAlso (TablaNumPedimentoAduana.Rows.Count > 0) Then
                 For Each row As DataRow In TablaNumPedimentoAduana.Rows
-                    query.AppendLine(String.Format("INSERT INTO {0}new (id, ClaveSAT, Anio, Aduana, Patente, Ejercicio, Cantidad, Importe) VALUES (@{0}{1}@)", row(0), tableName))
-                    query.AppendLine(String.Format("INSERT INTO {0} (id, ClaveSAT, Anio, Aduana, Patente, Ejercicio, Cantidad, Importe) SELECT id, ClaveSAT, Anio, Aduana, Patente, Ejercicio, Cantidad, Importe FROM {0}new", tableName))
-                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_Sincronizar_NumPedimentoAduanas '{0}', '{1}', @{1}, '', '', ''", [GLOBAL].gUsuario.Iniciales, row(0), row(1), row(2), row(3)))
+                    query.AppendLine(String.Format("INSERT INTO {0}new (id, ClaveSAT, Anio, Aduana, Patente, Ejercicio, Cantidad, Importe) VALUES (@{0}{1}@)", tableName, row(0).ToString().Replace("'", "''")))
+                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_Sincronizar_NumPedimentoAduanas '{0}', '{1}', @{1}, '{2}', '{3}', '{4}'", [GLOBAL].gUsuario.Iniciales, row(0).ToString().Replace("'", "''"), row(1).ToString().Replace("'", "''"), row(2).ToString().Replace("'", "''"), row(3).ToString().Replace("'", "''")))
                 Next
 
+                query.AppendLine(String.Format("INSERT INTO {0} (id, ClaveSAT, Anio, Aduana, Patente, Ejercicio, Cantidad, Importe) SELECT id, ClaveSAT, Anio, Aduana, Patente, Ejercicio, Cantidad, Importe FROM {0}new", tableName))
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
                 query.AppendLine("EXEC dbo.LogIt")
                 query.AppendLine(String.Format("Reseed {0}", tableName))
