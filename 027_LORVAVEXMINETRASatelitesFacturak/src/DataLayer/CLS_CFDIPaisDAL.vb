@@ -29,11 +29,11 @@ Namespace DataLayer
 
             If (Not TablaPais Is Nothing) AndAlso (TablaPais.Rows.Count > 0) Then
                 For Each row As DataRow In TablaPais.Rows
-                    query.AppendLine(String.Format("INSERT INTO {0}new (IdPais, Descripcion, Formato, ValidadorReg, ValidadorID) VALUES (@{0}{1}@)", row(0), tableName))
-                    query.AppendLine(String.Format("INSERT INTO {0} (IdPais, Descripcion, Formato, ValidadorReg, ValidadorID) SELECT IdPais, Descripcion, Formato, ValidadorReg, ValidadorID FROM {0}new", tableName))
-                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_sincronizar_paises '{0}', '{1}', @{1}, '{2}', '{3}', '{4}', '{5}'", [GLOBAL].gUsuario.Iniciales, row(0), row(1).ToString.Replace("'", "''"), row(2), row(3), row(4)))
+                    query.AppendLine(String.Format("INSERT INTO {0}new (IdPais, Descripcion, Formato, ValidadorReg, ValidadorID) VALUES (@{0}{1}@)", tableName, row(0)))
+                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_sincronizar_paises '{0}', '{1}', @{1}, '{2}', '{3}', '{4}', '{5}'", [GLOBAL].gUsuario.Iniciales, row(0), row(1).ToString.Replace("'", "''"), row(2).ToString.Replace("'", "''"), row(3).ToString.Replace("'", "''"), row(4).ToString.Replace("'", "''")))
                 Next
 
+                query.AppendLine(String.Format("INSERT INTO {0} (IdPais, Descripcion, Formato, ValidadorReg, ValidadorID) SELECT IdPais, Descripcion, Formato, ValidadorReg, ValidadorID FROM {0}new", tableName))
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
                 query.AppendLine("EXEC dbo.LogIt")
                 query.AppendLine(String.Format("Reseed {0}", tableName))
