@@ -31,7 +31,7 @@ Namespace DataLayer
                 For Each row As DataRow In TablaPatenteAduanal.Rows
                     query.AppendLine(String.Format("INSERT INTO {0}new (id, ClaveSAT, Descripcion) VALUES (@{0}{1}@)", row(0), tableName))
                     query.AppendLine(String.Format("INSERT INTO {0} (id, ClaveSAT, Descripcion) SELECT id, ClaveSAT, Descripcion FROM {0}new", tableName))
-                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_Sincronizar_PatenteAduanal '{0}', '{1}', @{1}, '{2}', ''", [GLOBAL].gUsuario.Iniciales, row(0), row(1).ToString(), row(2)))
+                    query.AppendLine(String.Format("EXEC dbo.sp_cfdi_Sincronizar_PatenteAduanal '{0}', '{1}', @{1}, '{2}', '{3}'", [GLOBAL].gUsuario.Iniciales, row(0), row(1).ToString(), row(2)))
                 Next
 
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
