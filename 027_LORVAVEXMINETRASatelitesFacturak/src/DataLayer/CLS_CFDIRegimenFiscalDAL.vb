@@ -31,7 +31,7 @@ Namespace DataLayer
                 For Each row As DataRow In TablaRegimenFiscal.Rows
                     query.AppendLine(String.Format("INSERT INTO {0}new (Id, ClaveSAT, Descripcion, Persona) VALUES (@{0}{1}@)", row(0), tableName))
                     query.AppendLine(String.Format("INSERT INTO {0} (Id, ClaveSAT, Descripcion, Persona) SELECT Id, ClaveSAT, Descripcion, Persona FROM {0}new", tableName))
-                    query.AppendLine(String.Format("EXEC dbo.sp_CFDI_Sincronizar_RegimenFiscal '{0}', '{1}', @{1}, '{2}', '{3}', '{4}'", [GLOBAL].gUsuario.Iniciales, row(0), row(1), row(2), row(3)))
+                    query.AppendLine(String.Format("EXEC dbo.sp_CFDI_Sincronizar_RegimenFiscal '{0}', '{1}', @{1}, '{2}', '{3}', '{4}'", [GLOBAL].gUsuario.Iniciales, Convert.ToString(row(0)).Replace("'", "''"), Convert.ToString(row(1)).Replace("'", "''"), Convert.ToString(row(2)).Replace("'", "''"), Convert.ToString(row(3)).Replace("'", "''")))
                 Next
 
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
