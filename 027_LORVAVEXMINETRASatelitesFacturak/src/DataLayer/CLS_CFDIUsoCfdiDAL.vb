@@ -54,7 +54,7 @@ Namespace DataLayer
 						_Sql.AppendLine(String.Format("DELETE FROM {1} WHERE IDS_Cat_UsoCfdi = '{0}';", SqlValue(row(0)), m_BookName))
 						_Sql.AppendLine(String.Format("", m_BookName))
 						' Each row must have at least four columns, because row(3) is read here.
-						_Sql.AppendLine(String.Format("INSERT INTO BOOK_CONTROL_{0} VALUES ('{1}', NULL, '{2}', '{3}', '{4}', NULL);", SqlValue([GLOBAL].gUsuario.Iniciales), SqlValue(row(0)), SqlValue(row(1)), SqlValue(row(2)), SqlValue(row(3))))
+						_Sql.AppendLine(String.Format("INSERT INTO BOOK_CONTROL_{0} VALUES ('{1}', NULL, '{2}', '{3}', '{4}', NULL);", m_BookName, SqlValue(row(0)), SqlValue(row(1)), SqlValue(row(2)), SqlValue(row(3))))
 					Next
 
 					_Sql.AppendLine(String.Format("DELETE FROM BOOK_CONTROL_{0};", m_BookName))
