@@ -62,8 +62,8 @@ Namespace DataLayer
 
 			End If
 			_Sql.AppendLine(String.Format("DELETE FROM BOOK_CONTROL_{0};", m_BookName))
-			' Targets CAT_ZONA_HORARIA rather than CAT_HELP.
-			_Sql.AppendLine(String.Format("DELETE FROM CAT_ZONA_HORARIA WHERE IDN_ID_REF >= 3000;"))
+			' Targets CAT_HELP.
+			_Sql.AppendLine(String.Format("DELETE FROM CAT_HELP WHERE IDN_ID_REF >= 3000;"))
 			_Sql.AppendLine(String.Format("", m_BookName))
 			_Sql.AppendLine(String.Format("TRUNCATE TABLE {0};", m_BookName))
 			SqlHelper.ExecuteNonQuery(_Sql.ToString(), Me.ConnectionString)
