@@ -91,6 +91,8 @@ Namespace DataLayer
 					Dim oFields As New List(Of CLS_FieldValues)
 
 					With ConfiguracionPacInfo
+						oFields.Add(New CLS_FieldValues("Usuario", .Usuario, Global.LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.ModEnums.FieldType.StringType))
+						oFields.Add(New CLS_FieldValues("Password", .Password, Global.LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.ModEnums.FieldType.StringType))
 						oFields.Add(New CLS_FieldValues("EmisorRfc", .EmisorRfc, Global.LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.ModEnums.FieldType.StringType))
 						oFields.Add(New CLS_FieldValues("EmisorNombre", .EmisorNombre, Global.LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.ModEnums.FieldType.StringType))
 						oFields.Add(New CLS_FieldValues("EmisorEmail", .EmisorEmail, Global.LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.ModEnums.FieldType.StringType))
