@@ -270,7 +270,7 @@ Partial Public Class CLS_DocumentoRelacionDAO
             Dim TableName As String
             Dim Filtro As String
             Dim Relacion As CLS_DocumentoRelacionInfo
-            Dim Pagado As Double
+            Dim Pagado As Decimal
 
             Maestra.ConnectionString = ConnectionString
 
@@ -286,12 +286,12 @@ Partial Public Class CLS_DocumentoRelacionDAO
                 Pagado = 0
 
                 For Each Row As DataRow In Anticipos.Rows
-                    Pagado += Row.Item("Monto")
+                    Pagado += CDec(Row.Item("Monto"))
                 Next
 
                 TableName = Maestra.GetHeaderTableName(CInt(Relacion.ComprobanteBookId))
 
-                SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET tipoPago_id = {1}, noPagos = '{2}' WHERE Id = '{3}'", TableName, "4115", If(Relacion.Total = Pagado, 1, 0), Relacion.ComprobanteId.ToString), ConnectionString, 99)
+                SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET tipoPago_id = {1}, noPagos = '{2}' WHERE Id = '{3}'", TableName, "4115", If(CDec(Relacion.Total) = Pagado, 1, 0), Relacion.ComprobanteId.ToString), ConnectionString, 99)
             Next
 
         Catch ex As Exception
