@@ -482,7 +482,7 @@ Public Class CLS_FacturasCancelacion_DAL
                 Dim company As CLS_CompaniaInfo = New CLS_CompaniaBAL().GetCompaniaInfo()
                 Dim strRFCFieldName As String = CStr(IIf(tipoComprobante = 0, "RECEPTOR_RFC", "EMISOR_RFC"))
                 Dim filterExpression As String = String.Format("[{0}]='{1}'", strRFCFieldName, Replace(company.Rfc, "'", "''"))
-                Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE {1} AND {2} BETWEEN '{3}' AND '{4}' AND ID_ESTATUS_CANCELACION={5}", HeaderTableName, filterExpression, "FECHA_CANCELACION", dInicio.ToString("yyyy-MM-dd"), dFinal.ToString("yyyy-MM-dd00:00:00"), 6)
+                Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE {1} AND {2} BETWEEN '{3}' AND '{4}' AND ID_ESTATUS_CANCELACION={5}", HeaderTableName, filterExpression, "FECHA_CANCELACION", dInicio.ToString("yyyy-MM-dd"), dFinal.ToString("yyyy-MM-dd '00:00:00'"), 6)
 
                 ' The header query text is written to SQL_Resultado_GetComprobantesByRangeDate.txt
                 ' in the current directory. Each detail query below is written to the same file in
@@ -533,7 +533,7 @@ Public Class CLS_FacturasCancelacion_DAL
 
                 Dim filterExpression As String = String.Format("[{0}]='{1}'", strRFCFieldName, Replace(company.Rfc, "'", "''"))
                 ' Both bounds are sent as date text; BETWEEN includes both ends.
-                Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE {1} AND [{2}] BETWEEN '{3}' AND '{4}'", HeaderTableName, filterExpression, "fecha!", dInicio.ToString("yyyy-MM-dd"), dFinal.ToString("yyyy-MM-dd00:00:00"))
+                Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE {1} AND [{2}] BETWEEN '{3}' AND '{4}'", HeaderTableName, filterExpression, "fecha!", dInicio.ToString("yyyy-MM-dd"), dFinal.ToString("yyyy-MM-dd '00:00:00'"))
 
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(strSQL, ConnectionString)
                 Return dt
