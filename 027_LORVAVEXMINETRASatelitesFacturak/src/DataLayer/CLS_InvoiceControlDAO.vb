@@ -24,6 +24,7 @@ Namespace DataLayer
 
             Try
                 PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(CreateTableScript, CONFIG.SystemConnectionString)
+                Return True
             Catch ex As Exception
                 Dim ErrorMessage As String = String.Format("Error al crear tabla dbVoucherLines: {0}", ex.Message)
                 Console.WriteLine(ErrorMessage)
@@ -40,7 +41,7 @@ Namespace DataLayer
                 Dim sbSQL As New System.Text.StringBuilder
                 Dim dtResult As DataTable
 
-                dtResult = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM dbInvoiceControl WHERE Serie='{0}' AND Folio='{1}' AND IsProcessed=0", Funciones.sqlEscape(serie), Funciones.sqlEscape(folio)), ConnectionString, 90)
+                dtResult = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM dbInvoiceControl WHERE Serie='{0}' AND Folio='{1}' AND RFCEmisor='{2}' AND IsProcessed=0", Funciones.sqlEscape(serie), Funciones.sqlEscape(folio), Funciones.sqlEscape(rfcEmisor)), ConnectionString, 90)
 
                 If dtResult Is Nothing OrElse dtResult.Rows.Count <= 0 Then
 
@@ -98,6 +99,7 @@ Namespace DataLayer
                 DataAccess.SqlHelper.ExecuteNonQuery(sbSQL.ToString, CONFIG.SystemConnectionString)
                 Return True
             Catch ex As Exception
+                Console.WriteLine(String.Format("Error al eliminar en " & BookName & ": {0}", ex.Message))
                 Return False
             End Try
 
