@@ -101,7 +101,7 @@ Namespace DataLayer
             Dim tableName = HeaderTableName
             Dim bookId As String = New CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBook(BookName).Id
 
-            Dim cn As New SqlConnection()
+            Using cn As New SqlConnection()
             cn.ConnectionString = CONFIG.SystemConnectionString
 
             cn.Open()
@@ -111,6 +111,7 @@ Namespace DataLayer
             Dim filasInsertadas As Integer = comandInsert.ExecuteNonQuery()
 
             cn.Close()
+            End Using
 
         End Sub
 
@@ -120,7 +121,7 @@ Namespace DataLayer
             Dim tableName = HeaderTableName
 
             Dim strSQL As String = "TRUNCATE TABLE " & tableName
-            Dim cn As New SqlConnection()
+            Using cn As New SqlConnection()
             cn.ConnectionString = CONFIG.SystemConnectionString
 
             cn.Open()
@@ -129,6 +130,7 @@ Namespace DataLayer
             Dim filas As Integer = command.ExecuteNonQuery()
 
             cn.Close()
+            End Using
 
         End Sub
 
