@@ -385,7 +385,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Numero, SqlFieldName, SqlFieldName, ColCount, TemplateFieldUI, 20, 112, True, 0, "Campo Tipo Comprobante")
 
@@ -399,7 +399,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Texto, SqlFieldName, ColCount, TemplateFieldUI, 100)
 
@@ -413,7 +413,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Texto, SqlFieldName, ColCount, TemplateFieldUI, 150)
 
@@ -427,7 +427,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Texto, SqlFieldName, ColCount, TemplateFieldUI, 200)
 
@@ -441,7 +441,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Texto, SqlFieldName, ColCount, TemplateFieldUI, 8000)
 
@@ -455,7 +455,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Numero, SqlFieldName, ColCount, TemplateFieldUI, 50)
 
@@ -463,13 +463,13 @@ Public Class CLS_MailTemplateDAO
 
                         SqlFieldName = "Send_Xml_File"
                         TemplateFieldName = String.Format("@{0}", SqlFieldName)
-                        TemplateFieldUI = "[#CHECK:Send_Pdf_File#]"
+                        TemplateFieldUI = "[#CHECK:Send_Xml_File#]"
 
                         If Not Datatable.Columns.Contains(SqlFieldName) Then
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Numero, SqlFieldName, ColCount, TemplateFieldUI, 50)
 
@@ -483,7 +483,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Numero, SqlFieldName, ColCount, TemplateFieldUI, 50)
 
@@ -497,7 +497,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Numero, SqlFieldName, ColCount, TemplateFieldUI, 50)
 
@@ -511,7 +511,7 @@ Public Class CLS_MailTemplateDAO
                             AddCommand &= IIf(AddCommand.Trim = String.Empty, TemplateFieldName, ", " & TemplateFieldName)
                         End If
 
-                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, TemplateFieldName, String.Format(AddCommandText & TemplateFieldName, HeaderTablename))
+                        UpdateCommand &= IIf(UpdateCommand.Trim = String.Empty, String.Format("{0} = {0}", SqlFieldName), String.Format(", {0} = {0}", SqlFieldName))
 
                         MOD_Funciones.CheckFieldinTemplate(j, FieldType.Numero, SqlFieldName, ColCount, TemplateFieldUI, 50)
 
