@@ -206,6 +206,7 @@ Partial Public Class CLS_QRCodeDAO
                 .Parameters("@ComprobanteId").Value = QRCodeInfo.ComprobanteId
                 .Parameters("@Direction").Value = QRCodeInfo.Direction
                 .Parameters("@QRCode").Value = QRCodeInfo.QRCode
+                .Parameters.AddWithValue("@Id", QRCodeInfo.Id)
 
                 ID = .ExecuteScalar
             End With
@@ -315,7 +316,7 @@ Partial Public Class CLS_QRCodeDAO
         Try
             Dim TableName As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
 
-            Dim valor As Integer = SqlHelper.ExecuteScalar(String.Format("SELECT COUNT(*) FROM [dbo].[{0}] WHERE [{1}] = {2} AND [{3}] = {4}, AND [{5}] = {6}", _
+            Dim valor As Integer = SqlHelper.ExecuteScalar(String.Format("SELECT COUNT(*) FROM [dbo].[{0}] WHERE [{1}] = {2} AND [{3}] = {4} AND [{5}] = {6}", _
                                                                          TableName, NO_COMPROBANTEID, ComprobanteId, NO_COMPROBANTEBOOKID, _
                                                                          ComprobanteBookId, NO_DIRECTION, Direction), ConnectionString)
 
