@@ -200,6 +200,7 @@ Namespace DataLayer
                 Dim XML As Object = Nothing
                 If String.IsNullOrWhiteSpace(HeaderTableName) = False Then
                     XML = SqlHelper.ExecuteScalar(String.Format("SELECT RawData FROM {0} WHERE [UUID] = '{1}'", HeaderTableName, SqlText(UUID)), ConnectionString)
+                    If IsDBNull(XML) Then Return Nothing
                     Return CStr(XML)
                 End If
                 Return Nothing
@@ -219,6 +220,7 @@ Namespace DataLayer
                 Dim XML As Object = Nothing
                 If String.IsNullOrWhiteSpace(HeaderTableName) = False Then
                     XML = SqlHelper.ExecuteScalar(String.Format("SELECT AcuseCancelado FROM {0} WHERE [UUID] = '{1}'", HeaderTableName, SqlText(UUID)), ConnectionString)
+                    If IsDBNull(XML) Then Return Nothing
                     Return CStr(XML)
                 End If
                 Return Nothing
@@ -273,13 +275,13 @@ Namespace DataLayer
             Try
                 ' ContienePDF counts BIN rows for each invoice in the first part and is fixed at 0
                 ' in the second part.
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT *, (SELECT COUNT([Id]) FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'BIN' AND UUID LIKE '%' + [UUID] + '%') AS [ContienePDF] FROM [{0}] WHERE [Status] = 'A' AND [NumErrores] = 0 AND [UUID] IN(SELECT DISTINCT [UUID] FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'XML' AND UUID LIKE '%' + [UUID] + '%') AND [UUID] NOT IN(SELECT DISTINCT [UUID] FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'BIN' AND UUID LIKE '%' + [UUID] + '%')", "eFact_ReceivedCFD_Header") &
+                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT *, (SELECT COUNT([Id]) FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'BIN' AND UUID LIKE '%' + [{0}].[UUID] + '%') AS [ContienePDF] FROM [{0}] WHERE [Status] = 'A' AND [NumErrores] = 0 AND [UUID] IN(SELECT DISTINCT [UUID] FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'XML' AND UUID LIKE '%' + [{0}].[UUID] + '%') AND [UUID] NOT IN(SELECT DISTINCT [UUID] FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'BIN' AND UUID LIKE '%' + [{0}].[UUID] + '%')", "eFact_ReceivedCFD_Header") &
              String.Format(" -- COMPROBANTES QUE TIENEN XML Y PDF EN ARCHIVO_CFD PERO LA FECHA DE MODIFICACIÓN ES MENOR AL REGISTRO DE LA BITACORA" & vbCrLf & _
              "UNION ALL                                                                                                                                         " & _
              "SELECT *, 0 [ContienePDF] FROM [{0}] WHERE [Status] = 'A' AND [NumErrores] = 0 AND [UUID] IN(SELECT [UUID] FROM [Archivo_CFD] WHERE Tabla = '{0}'   " & _
-             "AND Proceso = 'XML' AND UUID LIKE '%' + [UUID] + '%') AND [UUID] IN(SELECT [UUID] FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'BIN'        " & _
-             "AND UUID LIKE '%' + [UUID] + '%') AND ISNULL([FechaUltimaModificacion], fechaAlta) < (SELECT MIN(FechaAlta) FROM Bitacora WHERE Tabla = '{0}'     " & _
-             "AND UUID LIKE '%' + [UUID] + '%')", "eFact_ReceivedCFD_Header"), ConnectionString)
+             "AND Proceso = 'XML' AND UUID LIKE '%' + [{0}].[UUID] + '%') AND [UUID] IN(SELECT [UUID] FROM [Archivo_CFD] WHERE Tabla = '{0}' AND Proceso = 'BIN'        " & _
+             "AND UUID LIKE '%' + [{0}].[UUID] + '%') AND ISNULL([{0}].[FechaUltimaModificacion], [{0}].fechaAlta) < (SELECT MIN(FechaAlta) FROM Bitacora WHERE Tabla = '{0}'     " & _
+             "AND UUID LIKE '%' + [{0}].[UUID] + '%')", "eFact_ReceivedCFD_Header"), ConnectionString)
                 Return dt
             Catch ex As Exception
                 Throw New Exception(String.Format("Al obtener facturas con errores, Message: {0}", ex.Message))
