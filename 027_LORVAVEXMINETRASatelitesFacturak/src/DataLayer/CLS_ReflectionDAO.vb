@@ -30,7 +30,9 @@ Namespace DataLayer
             Try
                 Dim streamResource As Stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(String.Format("eFacturas.{0}", ScriptName))
                 If Not (streamResource Is Nothing) Then
-                    Result = (New StreamReader(streamResource)).ReadToEnd
+                    Using reader As New StreamReader(streamResource)
+                        Result = reader.ReadToEnd
+                    End Using
                 End If
             Catch ex As Exception
                 Dim sMessage As String = String.Format("Hubo un problema mientras se intentaba extraer un script del recurso empotrado, Mensaje: [{0}]", ex.Message)
