@@ -72,6 +72,7 @@ Public Class CLS_Retencion_DAL
 
             UpdateEstatusCancelado = Functions.UpdateinBook(operationInfo.BookId, valueList, Nothing, operationInfo.Id, ConnectionString)
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
