@@ -29,7 +29,7 @@ Public Class CLS_SATBancosDAL
                 For Each row As DataRow In TablaBancos.Rows
                     sScript.AppendLine(String.Format("-- Validando el Banco: {0}", Convert.ToString(row(0)).Replace(vbCr, " ").Replace(vbLf, " ")))
                     sScript.AppendLine("GO")
-                    sScript.AppendLine(String.Format("Update {0} set Descripcion='{2}', FechaInicioVigencia='{3}'where c_Banco='{1}' ", {[GLOBAL].gUsuario.Iniciales, Convert.ToString(row(0)).Replace("'", "''"), Convert.ToString(row(1)).Replace("'", "''"), Convert.ToString(row(2)).Replace("'", "''")}))
+                    sScript.AppendLine(String.Format("Update {0} set Descripcion='{2}', FechaInicioVigencia='{3}'where c_Banco='{1}' ", {Me.TableName, Convert.ToString(row(0)).Replace("'", "''"), Convert.ToString(row(1)).Replace("'", "''"), Convert.ToString(row(2)).Replace("'", "''")}))
                 Next
                 sScript.AppendLine("")
                 sScript.AppendLine("GO")
@@ -43,7 +43,7 @@ Public Class CLS_SATBancosDAL
 
     Public Function GetCatalogo() As DataTable
 
-        Dim SqlQuery As String = "SELECT * FROM [{0}].[dbo].[{1}]"
+        Dim SqlQuery As String = "SELECT * FROM [dbo].[{1}]"
         GetCatalogo = SqlHelper.ExecuteDatatable(String.Format(SqlQuery, Me.TableName, "vw_Get_Bancos"), ConnectionString)
     End Function
 End Class
