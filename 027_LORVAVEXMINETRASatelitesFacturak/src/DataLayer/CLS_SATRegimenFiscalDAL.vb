@@ -29,7 +29,7 @@ Public Class CLS_SATRegimenFiscalDAL
                 For Each row As DataRow In TablaRegimenFiscal.Rows
                     sScript.AppendLine(String.Format("-- Validando el Régimen Fiscal: {0}", Convert.ToString(row(0)).Replace(vbCr, " ").Replace(vbLf, " "), Me.TableName))
                     sScript.AppendLine(String.Format("INSERT INTO {0}", Me.TableName))
-                    sScript.AppendLine(String.Format("VALUES('{1}', '{2}', '{3}')", {[GLOBAL].gUsuario.Iniciales, Convert.ToString(row(0)).Replace("'", "''"), Convert.ToString(row(1)).Replace("'", "''"), Convert.ToString(row(2)).Replace("'", "''"), Convert.ToString(row(3)).Replace("'", "''")}))
+                    sScript.AppendLine(String.Format("VALUES('{1}', '{2}', '{3}', '{4}')", {[GLOBAL].gUsuario.Iniciales, Convert.ToString(row(0)).Replace("'", "''"), Convert.ToString(row(1)).Replace("'", "''"), Convert.ToString(row(2)).Replace("'", "''"), Convert.ToString(row(3)).Replace("'", "''")}))
                 Next
                 sScript.AppendLine(String.Format("-- Fin de la validación de {0}", Me.TableName))
                 sScript.AppendLine("GO")
