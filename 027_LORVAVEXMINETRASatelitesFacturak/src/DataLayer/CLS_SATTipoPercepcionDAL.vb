@@ -47,14 +47,15 @@ Public Class CLS_SATTipoPercepcionDAL
 
                 sql = New StringBuilder
                 For Each rowTipoPercepcion As DataRow In TablaTipoPercepcion.Rows
-                    sql.AppendLine(String.Format("Update {1} Set Descripcion = '{0}', Finicio ='',Ffin = '',IdEstatus = 1 where IdTipoPercepcion = '{0}';", SqlText(rowTipoPercepcion(0)), _TableName))
+                    sql.AppendLine(String.Format("Update {1} Set Descripcion = '{2}', Finicio ='',Ffin = '',IdEstatus = 1, Estatus = 1 where IdTipoPercepcion = '{0}';", SqlText(rowTipoPercepcion(0)), _TableName, SqlText(rowTipoPercepcion(1))))
 
                     ' With NOT EXISTS, an id already in the table is never inserted again, so
                     ' rerunning the same input adds no duplicates.
                     sql.AppendLine(String.Format("INSERT INTO {0}( IdTipoPercepcion, Descripcion, Finicio, Ffin, IdEstatus ) ", _TableName))
-                    sql.AppendLine(String.Format("Select '{1}', '{2}', '{3}', '',1 where NOT EXISTS (SELECT * FROM {0} WHERE IdTipoPercepcion = '{1}' ); ", SqlText(PROCNASA.GLOBAL.gUsuario.Iniciales), SqlText(rowTipoPercepcion(0)), SqlText(rowTipoPercepcion(1)), SqlText(rowTipoPercepcion(2))))
+                    sql.AppendLine(String.Format("Select '{1}', '{2}', '{3}', '',1 where NOT EXISTS (SELECT * FROM {0} WHERE IdTipoPercepcion = '{1}' ); ", _TableName, SqlText(rowTipoPercepcion(0)), SqlText(rowTipoPercepcion(1)), SqlText(rowTipoPercepcion(2))))
                 Next
                 sql.AppendLine(String.Format("update {0} set Estatus = -1 , FechaEliminado = GETDATE() where Estatus = 0;", _TableName))
+                sql.AppendLine(String.Format("update {0} set Estatus = 0 where Estatus = 1;", _TableName))
                 sql.AppendLine("UPDATE CATALOGOS_SAT SET FECHA_ULT_ACTUALIZACION = GETDATE() WHERE TABLA_SAT = 'c_TipoPercepcion';")
                 sql.AppendLine(String.Format("Update {0} set Estatus = -1 where Estatus = 1;", _TableName))
                 ' These two updates depend on their order: run the other way round, rows moved
