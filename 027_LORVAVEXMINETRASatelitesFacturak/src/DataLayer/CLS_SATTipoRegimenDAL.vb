@@ -42,8 +42,9 @@ Public Class CLS_SATTipoRegimenDAL
             If TablaTipoRegimen.Rows.Count > 0 Then
                 For Each rowTipoRegimen As DataRow In TablaTipoRegimen.Rows
                     sql.AppendLine(String.Format("IF EXISTS (select 1 from tiporegimen where idregimen = '{0}' ) BEGIN", SqlText(rowTipoRegimen(0)), _TableName))
-                    sql.AppendLine(String.Format("UPDATE {0} SET Descripcion= '{1}', FeInicioV = '', FeFinV='', IdEstatus = '{1}' Where idregimen ='{0}';", _TableName))
-                    sql.AppendLine(String.Format("Update {0} set Estatus = -1 , FechaEliminado = GETDATE() where idregimen = '{1}';", SqlText(PROCNASA.GLOBAL.gUsuario.Iniciales), SqlText(rowTipoRegimen(0)), SqlText(rowTipoRegimen(1))))
+                    sql.AppendLine(String.Format("UPDATE {0} SET Descripcion= '{1}', FeInicioV = '', FeFinV='', IdEstatus = 1 Where idregimen ='{2}';", _TableName, SqlText(rowTipoRegimen(1)), SqlText(rowTipoRegimen(0))))
+                    sql.AppendLine(String.Format("Update {0} set Estatus = -1 , FechaEliminado = GETDATE() where idregimen = '{1}';", _TableName, SqlText(rowTipoRegimen(0)), SqlText(rowTipoRegimen(1))))
+                    sql.AppendLine("END")
                 Next
                 ' Rows still at Estatus 0 are stamped as deleted with the current server time.
                 sql.AppendLine(String.Format("update {0} set Estatus = -1 , FechaEliminado = GETDATE() where Estatus = 0;", _TableName))
