@@ -89,7 +89,8 @@ Namespace DataLayer
                 Dim BaseDAO As New CLS_BaseDataObject
                 Dim dtTemplate As DataTable = MOD_Funciones.GetHeaderTableSchema(BookName)
 
-                Dim queryTotal As String = $"SELECT COUNT(*) FROM {BookName}"
+                Dim MaestraTotal As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
+                Dim queryTotal As String = $"SELECT COUNT(*) FROM {MaestraTotal.GetHeaderTableName(BookName)}"
                 Dim TotalRecords As Integer = BaseDAO.ExecuteScalar(queryTotal, Nothing, Nothing)
 
                 Dim AlterTableScript As String = String.Empty
@@ -104,7 +105,7 @@ Namespace DataLayer
 
                     If Not dtTemplate.Columns.Contains(FieldName) Then
 
-                        AlterTableScript &= IIf(AlterTableScript.Trim() = String.Empty, msg, vbCrLf & msg)
+                        AlterTableScript &= IIf(AlterTableScript.Trim() = String.Empty, FieldName & " NVARCHAR(50) NULL", ", " & FieldName & " NVARCHAR(50) NULL")
 
                     End If
 
@@ -120,7 +121,7 @@ Namespace DataLayer
 
                     If Not dtTemplate.Columns.Contains(FieldName) Then
 
-                        AlterTableScript &= IIf(AlterTableScript.Trim() = String.Empty, msg, vbCrLf & msg)
+                        AlterTableScript &= IIf(AlterTableScript.Trim() = String.Empty, FieldName & " FLOAT NULL", ", " & FieldName & " FLOAT NULL")
 
                     End If
 
@@ -397,9 +398,9 @@ Namespace DataLayer
         End Function
 
         ''' <summary>
-        ''' Seeds the default operation types. The current list is loaded once and not refreshed
-        ''' after an insert. Each entry is inserted only when Find, using that entry's own FindBy,
-        ''' returns Nothing.
+        ''' Seeds the default operation types. The current list is loaded once; the empty-description
+        ''' Ingreso entry, checked twice, is added to it when inserted. Each entry is inserted only
+        ''' when Find, using that entry's own FindBy, returns Nothing.
         ''' </summary>
         Public Sub VerifyDefaultCFDTypes()
 
@@ -514,6 +515,7 @@ Namespace DataLayer
                 If TiposComprobante.Find(AddressOf TipoOp.FindBy) Is Nothing Then
 
                     _DAO.Insert(TipoOp)
+                    TiposComprobante.Add(TipoOp)
 
                 End If
 
