@@ -153,7 +153,7 @@ Namespace DataLayer
                 __item = New CLS_TipoRelacionInfo
                 __item.Code = "01"
                 __item.Description = "Notas de crédito de los documentos relacionados"
-                __item.Note = "Reemplazo de CFDI previos"
+                __item.Note = "Notas de crédito de los documentos relacionados"
                 If __items.Find(AddressOf __item.FindBy) Is Nothing Then
                     __obj.Insert(__item)
                 End If
