@@ -54,7 +54,7 @@ Namespace DataLayer
         Public Function getGroupByUser(ByVal user As String) As DataTable
             Try
                 If Not String.IsNullOrEmpty(user) Then
-                    Dim grouphd As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT ugt.idAgrupacion, ugt.nombreAgrupacion FROM {0} AS ut INNER JOIN {0}_Det AS udt ON ut.id = udt.idheader INNER JOIN {0}_Det AS ugt ON ut.id = ugt.idHeader WHERE ut.IdUsuario = '{1}'", HeaderTableName, user.Replace("'", "''")), ConnectionString)
+                    Dim grouphd As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT ugt.idAgrupacion, ugt.nombreAgrupacion FROM {0} AS ut INNER JOIN {0}_Det AS ugt ON ut.id = ugt.idHeader WHERE ut.IdUsuario = '{1}'", HeaderTableName, user.Replace("'", "''")), ConnectionString)
                     Return grouphd
                 Else
                     Return Nothing
@@ -147,7 +147,7 @@ Namespace DataLayer
                     Throw New Exception("El objeto UserSucursalInfo no es válido")
                 End If
             Catch ex As Exception
-                String.Format("Error al borrar el objeto Usuario Grupo en el DAL. {0}", ex.Message)
+                Throw New Exception(String.Format("Error al borrar el objeto Usuario Grupo en el DAL. {0}", ex.Message))
             End Try
             Return Result
         End Function
