@@ -117,11 +117,11 @@ Namespace DataLayer.Clientes.ValroNor
 
         Public Function GetByDate(pDate As DateTime) As DataTable
             Try
-                ' Year, month and day are joined as plain integers with no zero padding, so month
-                ' 3 and day 5 give "-3-5". The time of day in pDate is ignored.
-                Dim strDate As String = String.Format("{0}-{1}-{2}", pDate.Year, pDate.Month, pDate.Day)
-                Dim strValue As String = strDate
-                Dim strQuery As String = String.Format("SELECT * FROM {0} WHERE FECHAENVIO LIKE {1}", HeaderTableName, strValue)
+                ' Year, month and day are joined with zero padding, so month 3 and day 5 give
+                ' "-03-05". The time of day in pDate is ignored.
+                Dim strDate As String = String.Format("{0:0000}-{1:00}-{2:00}", pDate.Year, pDate.Month, pDate.Day)
+                Dim strValue As String = String.Format("'{0}%'", strDate)
+                Dim strQuery As String = String.Format("SELECT * FROM {0} WHERE CONVERT(VARCHAR(10), FECHAENVIO, 120) LIKE {1}", HeaderTableName, strValue)
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(strQuery, Me.ConnectionString)
                 Return dt
             Catch ex As Exception
@@ -133,10 +133,10 @@ Namespace DataLayer.Clientes.ValroNor
 
         Public Function GetByDateRange(pStartDate As DateTime, pEndDate As DateTime) As DataTable
             Try
-                Dim strDateStart As String = String.Format("{0}-{1}-{2}", pStartDate.Year, pStartDate.Month, pStartDate.Day)
-                Dim strStartDate As String = strDateStart
-                Dim strDateEnd As String = String.Format("{0}-{1}-{2}", pEndDate.Year, pEndDate.Month, pEndDate.Day)
-                Dim strEndDate As String = strDateEnd
+                Dim strDateStart As String = String.Format("{0:0000}-{1:00}-{2:00}", pStartDate.Year, pStartDate.Month, pStartDate.Day)
+                Dim strStartDate As String = String.Format("'{0}'", strDateStart)
+                Dim strDateEnd As String = String.Format("{0:0000}-{1:00}-{2:00}", pEndDate.Year, pEndDate.Month, pEndDate.Day)
+                Dim strEndDate As String = String.Format("'{0}'", strDateEnd)
                 ' BETWEEN includes both ends. If pStartDate is later than pEndDate, the result is
                 ' empty. Only the date parts of both arguments are used.
                 Dim strQuery As String = String.Format("SELECT * FROM {0} WHERE FECHAENVIO BETWEEN {1} AND {2}", HeaderTableName, strStartDate, strEndDate)
