@@ -112,6 +112,7 @@ Public Class CLS_INEDAO
         Try
             StrINEBookName = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
 
+            If Not String.IsNullOrEmpty(StrINEBookName) Then
             Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE IdOperacion = {1}", StrINEBookName, GenericOperationId)
             DtComplemento = ExecuteDatatable(strSQL, Nothing, Nothing)
 
@@ -119,6 +120,8 @@ Public Class CLS_INEDAO
                 If DtComplemento.Rows.Count > 0 Then
                     ComplementoInfo = FillObject(DtComplemento.Rows(0))
                 End If
+            End If
+
             End If
 
             Return ComplementoInfo
