@@ -253,8 +253,8 @@ Public Class CLS_PorCuentadeTercerosDAO
                 ' The value is converted from its text form, so the text must be a plain integer.
                 ' A decimal rendered as "12.0" throws a FormatException, which the catch below
                 ' rewraps.
-                If Not IsDBNull(row("OperationId")) Then
-                    IpObject.OperacionId = Convert.ToInt32(row("OperationId").ToString)
+                If Not IsDBNull(row("OperacionId")) Then
+                    IpObject.OperacionId = Convert.ToInt32(row("OperacionId").ToString)
                 End If
 
                 If Not IsDBNull(row("BookId")) Then
@@ -313,7 +313,7 @@ Public Class CLS_PorCuentadeTercerosDAO
             Dim CLS_MAESTRA As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = Me.ConnectionString}
             Dim TableName As String
-            TableName = CLS_MAESTRA.GetHeaderTableName(BookName2)
+            TableName = CLS_MAESTRA.GetHeaderTableName(BookName3)
 
             Dim sql As String
             If Not String.IsNullOrEmpty(TableName) Then
@@ -406,7 +406,7 @@ Public Class CLS_PorCuentadeTercerosDAO
         Dim IpList As New List(Of CLS_Parte)
         Try
             Dim CLS_MAESTRA As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
-            Dim TableName As String = CLS_MAESTRA.GetHeaderTableName(BookName3)
+            Dim TableName As String = CLS_MAESTRA.GetHeaderTableName(BookName2)
             If Not String.IsNullOrEmpty(TableName) Then
                 Dim sql As String = String.Format("SELECT * FROM {0} WHERE OperationId = {1}", TableName, OperationId)
                 Data = Me.ExecuteDatatable(sql, Nothing, Nothing)
