@@ -135,7 +135,7 @@ Public Class CLS_ServiciosPacialesDAO
             soDatos.NoExterior = dRow("numextn").ToString()
             soDatos.NoInterior = dRow("numintn").ToString()
             soDatos.Referencia = dRow("refern").ToString()
-            soDatos.Colonia = dRow("localidadn").ToString()
+            soDatos.Colonia = dRow("colonian").ToString()
             soDatos.Localidad = dRow("localidadn").ToString()
             soDatos.Municipio = dRow("municipion").ToString()
             soDatos.Estado = dRow("estadon").ToString()
