@@ -176,7 +176,7 @@ Namespace DataLayer.Complementos
                 ' When the header table name for the book cannot be resolved, no query runs and
                 ' Nothing is returned.
                 If Not String.IsNullOrEmpty(HeaderTableName) Then
-                    Query = String.Format("SELECT * FROM {0} WHERE {2} = {1}", HeaderTableName, OperationId, OperationBookId)
+                    Query = String.Format("SELECT * FROM {0} WHERE {1} = {2} AND {3} = {4}", HeaderTableName, NAME_NODE_OPERACION_BOOK_ID, OperationBookId, NAME_NODE_OPERACION_ID, OperationId)
                     qResult = Me.ExecuteDatatable(Query, Nothing, Nothing)
                     If qResult IsNot Nothing Then
                         If qResult.Rows.Count > 0 Then
