@@ -207,6 +207,7 @@ Namespace DataLayer.Guardata
                 Dim HeaderTableName As String = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = ConnectionString}).GetHeaderTableName(m_BookName)
                 ' Ordering by Pos descending and taking only the first row returns the record with
                 ' the highest Pos. Any other records for the same GeneralId are ignored.
+                If Not String.IsNullOrEmpty(HeaderTableName) Then
                 Dim strSql As String = String.Format("SELECT 0 as Id, * FROM {0} Where [Operacion.GeneralId] = {1} Order By Pos Desc", HeaderTableName, GenericOperationId)
 
                 dt = ExecuteDatatable(strSql, Nothing, Nothing)
@@ -215,6 +216,7 @@ Namespace DataLayer.Guardata
                     If dt.Rows.Count > 0 Then
                         res = LlenaListadoComercioExterior(dt.Rows(0))
                     End If
+                End If
                 End If
             Catch ex As Exception
                 Throw ex
@@ -366,7 +368,7 @@ Namespace DataLayer.Guardata
                 ' Loading a header runs one more query for its goods, and each goods row then runs
                 ' one for its descriptions. A list of 3 headers with 4 goods each costs 1 + 3 + 12
                 ' = 16 queries.
-                res.Mercancias = GetComplementoByOperationId2(0, res.Id)
+                res.Mercancias = GetComplementoByOperationId2("", dt("Num_Doc"))
                 'Relacion del comercio exterior con la operacion (OPERACION.ID)
                 res.OperacionId = IIf(Not IsDBNull(dt("Operacion.Id")), dt("Operacion.Id"), 0)
                 'Relacion del comercio exterior con la operacion (OPERACION.BOOKID)
@@ -644,9 +646,9 @@ Namespace DataLayer.Guardata
                 res.ValorDolares = IIf(Not IsDBNull(dt("ValorDolares")), dt("ValorDolares"), 0)
 
                 res.DescripcionesEspecificas = New List(Of Entity.CLS_DescripcionEspecifica)
-                ' Each goods row queries its own specific descriptions, keyed by the Id column of
-                ' this row.
-                res.DescripcionesEspecificas = GetComplementoByOperationId3(0, dt("Id"))
+                ' Each goods row queries its own specific descriptions, keyed by the document
+                ' number of this row.
+                res.DescripcionesEspecificas = GetComplementoByOperationId3(0, dt("Num_Doc"))
             End If
 
             Return res
