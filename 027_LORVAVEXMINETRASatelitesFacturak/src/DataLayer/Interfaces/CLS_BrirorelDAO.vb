@@ -39,25 +39,19 @@ Namespace DataLayer.Interfaces
                                 Dim fp As String
                                 For inv = 0 To fsp.Length - 1
                                     fp = fsp(inv)
-                                    ' The whole path is tested, case-sensitively, so a file whose
-                                    ' folder contains "xml" is also read here, and a ".XML" file
-                                    ' goes to the branch that only files it away.
-                                    If fp.Contains("xml") Then
+                                    ' Only the file extension is tested, ignoring case.
+                                    If String.Equals(Path.GetExtension(fp), ".xml", StringComparison.OrdinalIgnoreCase) Then
                                         fil = New FileInfo(fp)
-                                        ' Deserialization runs outside the per-file Try, so an
-                                        ' unreadable file reaches the outer handler, which stops
-                                        ' the loop and leaves the remaining files in the input
-                                        ' folder.
-                                        XCfdv32 = Comprobante.Deserialize(CLS_Xml.GetXMLString(fp, String.Empty))
+                                        ' Deserialization runs inside the per-file Try, so an
+                                        ' unreadable file is handled as a per-file error.
 
                                         Try
+                                            XCfdv32 = Comprobante.Deserialize(CLS_Xml.GetXMLString(fp, String.Empty))
                                             If Not XCfdv32 Is Nothing Then
 
-                                                ' The folio is the file name up to the dot before
-                                                ' the last "xml", e.g. "A123.xml" gives LastIndexOf
-                                                ' 5 and the folio "A123"; a name without "xml"
-                                                ' throws here and is handled as a per-file error.
-                                                Dim folio As String = fil.Name.Substring(0, fil.Name.LastIndexOf("xml") - 1)
+                                                ' The folio is the file name without its extension,
+                                                ' e.g. "A123.xml" gives the folio "A123".
+                                                Dim folio As String = Path.GetFileNameWithoutExtension(fil.Name)
                                                 ' A missing serie becomes "N/A", and that value is
                                                 ' also used for the lookup below and for the serie
                                                 ' catalog.
@@ -117,9 +111,9 @@ Namespace DataLayer.Interfaces
                                                         End If
                                                     End If
                                                     .Subtotal = Val(XCfdv32.subTotal)
-                                                    ' The stored total is net of withheld VAT, e.g.
-                                                    ' total 1160 with 106.67 withheld gives 1053.33.
-                                                    .TotalImporte = XCfdv32.total - .IvaRetenido
+                                                    ' The stored total is the invoice total, which is
+                                                    ' already net of withheld VAT.
+                                                    .TotalImporte = XCfdv32.total
 
                                                     .esEditable = False
 
@@ -196,12 +190,13 @@ Namespace DataLayer.Interfaces
                                                     ' of the same name already filed today is replaced.
                                                     If File.Exists(rutaArchivo) Then File.Delete(rutaArchivo)
 
-                                                    File.Move(fp, String.Format("{0}{1}", mod_path_(rutaproceso), fil.Name))
-                                                    ' The stored file name points to the new location,
-                                                    ' so the move has to happen before Insert.
+                                                    ' The stored file name points to the new location;
+                                                    ' the file is moved only after Insert succeeds.
                                                     .FacturakFileNameTXT = String.Format("{0}{1}", mod_path_(rutaproceso), fil.Name)
 
                                                     Insert(factura)
+
+                                                    File.Move(fp, String.Format("{0}{1}", mod_path_(rutaproceso), fil.Name))
 
                                                 End With
                                             End If
@@ -240,10 +235,10 @@ Namespace DataLayer.Interfaces
                 End If
             Catch ex As Exception
                 ' Errors that reach this point end the whole import and are rethrown with the
-                ' original message only.
+                ' original exception as inner exception.
                 Dim mensaje As String = String.Format("Error al importar el archivo error:{0}.", ex.Message)
                 Console.WriteLine(mensaje)
-                Throw New Exception(mensaje)
+                Throw New Exception(mensaje, ex)
             End Try
         End Sub
 
