@@ -172,7 +172,7 @@ Namespace DataLayer.Interfaces
                                     .Sucursal = oClasssuc.GetSucursal(CInt(fBaseDatoAdminPaqSQL.Rows(0)("CVE_SUC").ToString.Trim))
                                     Dim oClassSerie As New BusinessLayer.CLS_SerieBAL
                                     .Serie = oClassSerie.GetSeriesBySerie(.FolioSerie)
-                                    Dim fCodigoReceptor As String = fOperacionRow("CVE_CLPV")
+                                    Dim fCodigoReceptor As String = If(IsDBNull(fOperacionRow("CVE_CLPV")), Nothing, CStr(fOperacionRow("CVE_CLPV")))
                                     ' The customer is looked up only when CVE_CLPV is above zero;
                                     ' otherwise the receiver data stays as it was.
                                     If fCodigoReceptor IsNot Nothing AndAlso fCodigoReceptor > 0 Then
@@ -213,12 +213,12 @@ Namespace DataLayer.Interfaces
                                     ' operation keeps no earlier lines.
                                     .Detalle.Clear()
                                     'Partidas
-                                    Dim fDetalles As DataRow() = fMovMon.Select("REFER=" & fOperacionRow("CVE_DOC").ToString.Trim)
+                                    Dim fDetalles As DataRow() = fMovMon.Select("REFER='" & fOperacionRow("CVE_DOC").ToString.Trim.Replace("'", "''") & "'")
                                     For Each fDetalleRow As DataRow In fDetalles
                                         Dim fUnidadDetalle As String = String.Empty
                                         ' A unit key with no match in MAEUNIMED leaves the unit
                                         ' text empty.
-                                        Dim fFilaUnidad As DataRow() = fMaeUniMed.Select("CVE_UNI=" & fDetalleRow("CVE_UNI"))
+                                        Dim fFilaUnidad As DataRow() = If(IsDBNull(fDetalleRow("CVE_UNI")), New DataRow() {}, fMaeUniMed.Select("CVE_UNI=" & fDetalleRow("CVE_UNI")))
                                         If fFilaUnidad IsNot Nothing AndAlso fFilaUnidad.Length >= 1 Then
                                             fUnidadDetalle = fFilaUnidad(0)("DES_UNI").ToString.Trim
 
@@ -227,7 +227,7 @@ Namespace DataLayer.Interfaces
                                         Dim fDescripcionDetalle As String = String.Empty
                                         ' The line description is the MAEPROVSE name keyed by the
                                         ' line's CVE_CLPV, and stays empty when no row matches.
-                                        Dim fFilasDescripcion As DataRow() = fMaeProv.Select("CVE_PROV=" & fDetalleRow("CVE_CLPV"))
+                                        Dim fFilasDescripcion As DataRow() = If(IsDBNull(fDetalleRow("CVE_CLPV")), New DataRow() {}, fMaeProv.Select("CVE_PROV=" & fDetalleRow("CVE_CLPV")))
                                         If fFilasDescripcion IsNot Nothing AndAlso fFilasDescripcion.Length >= 1 Then
                                             fDescripcionDetalle = fFilasDescripcion(0)("NOMBRE").ToString.Trim
 
@@ -235,7 +235,7 @@ Namespace DataLayer.Interfaces
                                         Dim fDetalle As New CLS_OperacionDetalleInfo
                                         fDetalle.Cantidad = fDetalleRow("CANT")
                                         fDetalle.Unidades = fUnidadDetalle
-                                        fDetalle.Identificacion = fDetalleRow("CVE_CLPV")
+                                        fDetalle.Identificacion = fDetalleRow("CVE_CLPV").ToString
                                         fDetalle.Descripcion = fDescripcionDetalle
                                         fDetalle.ValorUnitario = fDetalleRow("PREC")
                                         ' The line amount is the movement row's own TOTALDOC, not
