@@ -83,6 +83,7 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                                             ' way in.
                                             sr1 = New IO.StreamReader(Archivo_dic1_Path, System.Text.Encoding.UTF7)
                                             sr2 = New IO.StreamReader(Archivo_dic2_Path, System.Text.Encoding.UTF7)
+                                            Try
 
                                             If sr1 IsNot Nothing Then
                                                 ' Field 0 is whatever precedes the first "|" and is
@@ -500,7 +501,10 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                                                     ' batch's only output is the final SELECT.
                                                     Dim Sql_Insert As New System.Text.StringBuilder("SET NOCOUNT ON")
                                                     Sql_Insert.AppendLine()
+                                                    Sql_Insert.AppendLine("SET XACT_ABORT ON")
+                                                    Sql_Insert.AppendLine("BEGIN TRANSACTION")
                                                     Sql_Insert.Append(StrBuilder.ToString)
+                                                    Sql_Insert.AppendLine("COMMIT TRANSACTION")
                                                     ' Returns the new Id only when the insert ran in
                                                     ' this batch. For a Serie and Folio already loaded,
                                                     ' @OperacionId is NULL and "Id = NULL" matches no
@@ -512,8 +516,9 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                                                     Sql_Insert.AppendLine("WHERE Serie = @Serie")
                                                     Sql_Insert.AppendLine("AND Id = @OperacionId")
                                                     ' The header, all concept rows and the final SELECT
-                                                    ' go to the server as one batch, and the script
-                                                    ' opens no explicit transaction. ISNULL guarantees a
+                                                    ' go to the server as one batch, and the header and
+                                                    ' concept rows run in one transaction that any error
+                                                    ' rolls back. ISNULL guarantees a
                                                     ' number, so CInt never receives DBNull.
                                                     Dim OperacionId As Integer = CInt(SqlHelper.ExecuteScalar(Sql_Insert.ToString, Config.SystemConnectionString))
                                                     If OperacionId > 0 Then
@@ -549,8 +554,8 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                                                     ' it is missing.
                                                     If Not IO.Directory.Exists(Enviados_GeneradosPath) Then IO.Directory.CreateDirectory(Enviados_GeneradosPath)
 
-                                                    ' Move failures are swallowed without a message. The
-                                                    ' files then stay in the input folder and are picked
+                                                    ' Move failures are reported as a message. Files not
+                                                    ' yet moved stay in the input folder and are picked
                                                     ' up again next run, where the duplicate check keeps
                                                     ' the header from being inserted twice.
                                                     Try
@@ -575,10 +580,14 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                                                         End If
 
                                                     Catch err As Exception
-
+                                                        SetNewMensaje(String.Format("Ocurrió el siguiente error: {0}.", err.Message))
                                                     End Try
                                                 End If
                                             End If
+                                            Finally
+                                                sr1.Close()
+                                                sr2.Close()
+                                            End Try
 
                                         Else
                                             Throw New Exception("El documento no contiene archivo de Vehículos usados")
@@ -670,6 +679,7 @@ Public Class CLS_FilesAgenciasSelneliaDAO
 
             If sr2 IsNot Nothing Then
                 srResult = sr2.ReadToEnd
+                sr2.Close()
             End If
 
             If srResult IsNot Nothing Then
@@ -682,7 +692,7 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                 vehiculoUsadoInfo.NumeroSerie = Funciones.sqlEscape(datos_Registros_VehUsado(1).Trim)
                 vehiculoUsadoInfo.Marca = Funciones.sqlEscape(datos_Registros_VehUsado(2).Trim)
                 vehiculoUsadoInfo.Tipo = Funciones.sqlEscape(datos_Registros_VehUsado(3).Trim)
-                vehiculoUsadoInfo.NumeroMotor = CStr(IIf(Funciones.sqlEscape(datos_Registros_VehUsado(4).Trim).Length <= 17, Funciones.sqlEscape(datos_Registros_VehUsado(4).Trim), Funciones.sqlEscape(datos_Registros_VehUsado(4).Trim).Substring(1, 17)))
+                vehiculoUsadoInfo.NumeroMotor = CStr(IIf(Funciones.sqlEscape(datos_Registros_VehUsado(4).Trim).Length <= 17, Funciones.sqlEscape(datos_Registros_VehUsado(4).Trim), Funciones.sqlEscape(datos_Registros_VehUsado(4).Trim).Substring(0, 17)))
                 vehiculoUsadoInfo.ClaveVehicular = Funciones.sqlEscape(datos_Registros_VehUsado(5).Trim)
                 vehiculoUsadoInfo.Modelo = Funciones.sqlEscape(datos_Registros_VehUsado(6).Trim)
                 ' NIV is always stored empty.
@@ -705,7 +715,8 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                 vehiculosUsadosDAO.Insert(vehiculoUsadoInfo)
 
             End If
-        Catch
+        Catch ex As Exception
+            SetNewMensaje(String.Format("Ocurrió el siguiente error: {0}.", ex.Message))
             Return 0
         End Try
 
