@@ -288,10 +288,10 @@ Namespace DataLayer.Interfaces
 
                         Next
 
-                        SQLStatement.AppendLine("END TRY")
-                        SQLStatement.AppendLine("BEGIN CATCH")
-
                     Next
+
+                    SQLStatement.AppendLine("END TRY")
+                    SQLStatement.AppendLine("BEGIN CATCH")
 
 
                     SQLStatement.AppendLine("  if @@trancount > 0 rollback" & vbNewLine & "  select -1" & vbNewLine & "  return")
