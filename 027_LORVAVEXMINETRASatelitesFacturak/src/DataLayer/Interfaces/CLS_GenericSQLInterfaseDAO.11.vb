@@ -65,7 +65,7 @@ Namespace DataLayer.Interfaces
                     Using Command As New SqlCommand("Update top (1) facturas_encabezado set FolioNumber=FolioNumberPresumed where FolioOriginalUUID=@FolioOriginalUUID", Connection)
                         Command.Parameters.Add("@FolioOriginalUUID", SqlDbType.VarChar).Value = FactUUIDRel
                         Connection.Open()
-                        Command.ExecuteNonQuery()
+                        Return Command.ExecuteNonQuery() > 0
                     End Using
                 End Using
             End If
@@ -123,7 +123,7 @@ Namespace DataLayer.Interfaces
                             ValString = ValCleanString
                         End If
 
-                        If IsNumeric(Val(ValString)) Then
+                        If String.IsNullOrWhiteSpace(ValString) OrElse IsNumeric(ValString) Then
                             Response = CDec(Val(ValString.ToString.Trim))
                         Else
                             ' En el caso que no sea numerico tira error
@@ -233,7 +233,7 @@ Namespace DataLayer.Interfaces
                         End If
 
                         If Not String.IsNullOrEmpty(UpdateQuery) Then
-                            SqlHelper.ExecuteNonQuery(String.Format(cSQL_Add_Column_Update_Encabezado, UpdateQuery), ConnectionString)
+                            SqlHelper.ExecuteNonQuery(String.Format(cSQL_Add_Column_Update_Encabezado, UpdateQuery.Replace(", ADD ", ", ")), ConnectionString)
                         End If
                         ' ********* update table when is needed *********
                         ' ******************* DETALLE ********************
@@ -285,7 +285,7 @@ Namespace DataLayer.Interfaces
                             End If
                         End If
                         If ProdInfo.EstuderVersion <= "3.6.0.2" Then
-                            If m_EncabezadoSchema IsNot Nothing Then
+                            If m_DetalleSchema IsNot Nothing Then
                                 If Not m_DetalleSchema.Columns.Contains("FiscalRegimeCodeIssued") Then
                                     UpdateQuery &= String.Format("{0} ADD {1} varchar(20) DEFAULT NULL", IIf(Not String.IsNullOrEmpty(UpdateQuery), ",", String.Empty), "FiscalRegimeCodeIssued")
                                 End If
@@ -319,20 +319,21 @@ Namespace DataLayer.Interfaces
                             End If
                         End If
                         If ProdInfo.EstuderVersion <= "3.5.2.3" Then
-                            If m_EncabezadoSchema IsNot Nothing Then
+                            If m_DetalleSchema IsNot Nothing Then
                                 If Not m_DetalleSchema.Columns.Contains("Account") Then
                                     UpdateQuery &= String.Format("{0} ADD {1} varchar(20) DEFAULT NULL", IIf(Not String.IsNullOrEmpty(UpdateQuery), ",", String.Empty), "Account")
                                 End If
                             End If
                         End If
                         If Not String.IsNullOrEmpty(UpdateQuery) Then
-                            SqlHelper.ExecuteNonQuery(String.Format(cSQL_Add_Column_Update_Detalle, UpdateQuery), ConnectionString)
+                            SqlHelper.ExecuteNonQuery(String.Format(cSQL_Add_Column_Update_Detalle, UpdateQuery.Replace(", ADD ", ", ")), ConnectionString)
                         End If
                         ' create needed true tables
                         Dim SQLText As New StringBuilder(cSQL_Create_FacturaRelacionados_SQLCommand)
                         SQLText.AppendLine()
                         SQLText.AppendLine(cSQL_CREATE_TABLE_CATALOGOS)
                         SqlHelper.ExecuteNonQuery(SQLText.ToString, ConnectionString)
+                        Return True
                         ' *************************************
                     End If
                 End If
