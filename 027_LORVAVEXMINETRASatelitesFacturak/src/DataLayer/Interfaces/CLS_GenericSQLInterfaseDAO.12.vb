@@ -97,7 +97,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             Dim sqlFactorRel As String = "select * from minetra.interfase_facturak where facturakfolio_fiscal = '{1}' and libro_id = {0}"
             Dim dtAuxResultFactura As DataTable = Nothing
             Dim drFacturaRelResult As DataRow
-            dtAuxResultFactura = SqlHelper.ExecuteDatatable(String.Format(sqlFactorRel, BookId, Replace(UUID, "'", "''")), ConnString)
+            dtAuxResultFactura = SqlHelper.ExecuteDatatable(String.Format(sqlFactorRel, BookId, Replace(UUID, "'", "''")), If(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
             If Not dtAuxResultFactura Is Nothing AndAlso dtAuxResultFactura.Rows.Count > 0 Then
                 Dim drFacturaRel As DataRow = dtAuxResultFactura.Rows(0)
                 drFacturaRelResult = drFacturaRel
