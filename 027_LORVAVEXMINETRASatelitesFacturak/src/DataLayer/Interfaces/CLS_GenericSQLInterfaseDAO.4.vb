@@ -107,13 +107,13 @@ Namespace DataLayer.Interfaces
                             validaVersion(.Item("sVersionCFDI").ToString().Trim())
                         End If
 
-                        ' A DBNull value, the literal text "NULL", or blank text falls back to
-                        ' branch 1. The second half of the test reduces to the blank case, because
-                        ' blank text is never numeric.
-                        If IsDBNull(.Item("dFechaEmision")) OrElse (.Item("dFechaEmision").ToString.Trim = "NULL") OrElse (IsNumeric(.Item("dFechaEmision").ToString.Trim) = False AndAlso (.Item("dFechaEmision").ToString.Trim = String.Empty)) Then
+                        ' A DBNull value, the literal text "NULL", blank text or any other
+                        ' non-numeric text falls back to branch 1. The last part of the test also
+                        ' covers the blank case, because blank text is never numeric.
+                        If IsDBNull(.Item("dFechaEmision")) OrElse (.Item("dFechaEmision").ToString.Trim = "NULL") OrElse (IsNumeric(.Item("dFechaEmision").ToString.Trim) = False OrElse (.Item("dFechaEmision").ToString.Trim = String.Empty)) Then
                             idSucursal = 1
                         Else
-                            ' The implicit conversion to Integer throws on non-numeric text, and
+                            ' The implicit conversion to Integer throws on values out of range, and
                             ' the catch block below wraps that error.
                             idSucursal = .Item("dFechaEmision")
                         End If
