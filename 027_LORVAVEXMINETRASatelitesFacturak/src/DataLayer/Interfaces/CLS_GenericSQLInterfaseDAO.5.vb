@@ -285,10 +285,13 @@ Namespace DataLayer.Interfaces
                         Case Else
                             gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ver3
                     End Select
+                    Return True
                 End If
 
 
             End If
+
+            Return False
 
         End Function
 
