@@ -22,7 +22,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 
                     ' Values are positional. Adding, removing or reordering any Append shifts
                     ' every later value into a different column of the target insert.
-                    sScript.Append(String.Format("(null,{0},{0},{0},", "'", "null"))
+                    sScript.Append(String.Format("(null,{0},{1},{1},", "'", "null"))
                     sScript.Append(String.Format("{0},", "null"))
                     sScript.Append(String.Format("{0},", "null"))
                     sScript.Append(String.Format("{0},", "null"))
@@ -62,13 +62,12 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     ' TipoCambioDR goes through sqlEscape like the text fields. The amounts from
                     ' NumParcialidad through ImpSaldoInsoluto are appended raw.
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.TipoCambioDR)))
-                    ' Raw values go through String.Format with no format provider, so they use the
-                    ' current thread culture. Under a culture whose decimal separator is a comma,
-                    ' 1234.5 is written as "1234,5".
-                    sScript.Append(String.Format("{0},", .NumParcialidad))
-                    sScript.Append(String.Format("{0},", .ImpSaldoAnt))
-                    sScript.Append(String.Format("{0},", .ImpPagado))
-                    sScript.Append(String.Format("{0},", .ImpSaldoInsoluto))
+                    ' These amounts are formatted with the invariant culture, so 1234.5 is always
+                    ' written as "1234.5".
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .NumParcialidad))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .ImpSaldoAnt))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .ImpPagado))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .ImpSaldoInsoluto))
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Observaciones)))
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Observaciones2)))
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Observaciones3)))
@@ -79,18 +78,18 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Observaciones8)))
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Observaciones9)))
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Observaciones10)))
-                    ' The Extranumerico values are also appended raw and follow the same
-                    ' current-culture formatting as the amounts above.
-                    sScript.Append(String.Format("{0},", .Extranumerico))
-                    sScript.Append(String.Format("{0},", .Extranumerico2))
-                    sScript.Append(String.Format("{0},", .Extranumerico3))
-                    sScript.Append(String.Format("{0},", .Extranumerico4))
-                    sScript.Append(String.Format("{0},", .Extranumerico5))
-                    sScript.Append(String.Format("{0},", .Extranumerico6))
-                    sScript.Append(String.Format("{0},", .Extranumerico7))
-                    sScript.Append(String.Format("{0},", .Extranumerico8))
-                    sScript.Append(String.Format("{0},", .Extranumerico9))
-                    sScript.Append(String.Format("{0},", .Extranumerico10))
+                    ' The Extranumerico values are also appended raw, formatted with the invariant
+                    ' culture.
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico2))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico3))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico4))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico5))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico6))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico7))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico8))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico9))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .Extranumerico10))
 
                     sScript.Append(")")
 
@@ -194,10 +193,9 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Incoterm)))
                     sScript.Append(String.Format("{0},", .Subdivision))
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Observaciones)))
-                    ' TipoCambioUSD and TotalUSD are formatted under the current culture, the same
-                    ' as the amounts in the detail row.
-                    sScript.Append(String.Format("{0},", .TipoCambioUSD))
-                    sScript.Append(String.Format("{0},", .TotalUSD))
+                    ' TipoCambioUSD and TotalUSD are formatted with the invariant culture.
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .TipoCambioUSD))
+                    sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", .TotalUSD))
                     ' Emisor and Emisor.Domicilio must not be Nothing. Otherwise the
                     ' NullReferenceException is caught and comes back with the prefixed message.
                     sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(.Emisor.Curp)))
@@ -270,11 +268,11 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                         sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(Merc.NoIdentificacion)))
                         sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(Merc.FraccionArancelaria)))
                         ' CantidadAduana, ValorUnitarioAduana and ValorDolares are appended raw
-                        ' under the current culture.
-                        sScript.Append(String.Format("{0},", Merc.CantidadAduana))
+                        ' with the invariant culture.
+                        sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", Merc.CantidadAduana))
                         sScript.Append(String.Format("{0},", LORVAVEX.EVRERA.Funciones.sqlEscape(Merc.UnidadAduana)))
-                        sScript.Append(String.Format("{0},", Merc.ValorUnitarioAduana))
-                        sScript.Append(String.Format("{0},", Merc.ValorDolares))
+                        sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", Merc.ValorUnitarioAduana))
+                        sScript.Append(String.Format(Globalization.CultureInfo.InvariantCulture, "{0},", Merc.ValorDolares))
                         ' Every item needs at least one entry in DescripcionesEspecificas. An
                         ' empty collection fails the index and aborts the whole script, and any
                         ' entries after the first are not written.
