@@ -239,7 +239,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                                 strQuery.Clear()
                                 strQuery.AppendLine(String.Format("SELECT FOLIO, PCFDCM_ID, PCFDCM_CPAGO
                                                       FROM {0}
-                                                      WHERE {2} = '{1}' ", TableHeaderName, IIf(Not String.IsNullOrWhiteSpace(UUID), Replace(UUID, "'", "''"), Replace(folio, "'", "''")), IIf(Not String.IsNullOrWhiteSpace(UUID), "emrfc", "serieDoc")))
+                                                      WHERE {2} = '{1}' ", TableHeaderName, IIf(Not String.IsNullOrWhiteSpace(UUID), Replace(UUID, "'", "''"), Replace(folio, "'", "''")), IIf(Not String.IsNullOrWhiteSpace(UUID), "emrfc", "FOLIO")))
 
                                 Dim dtinvoice As DataTable = SqlHelper.ExecuteDatatable(strQuery.ToString(), IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, FacturakConnectionString))
 
@@ -248,7 +248,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                                     ' These Integer conversions throw if the first row holds null
                                     ' or non-numeric values; the error is rethrown with the
                                     ' message below.
-                                    Dim idBook As Integer = dtinvoice.Rows(0).Item("PCFDCM_ID")
+                                    Dim idBook As Integer = dtinvoice.Rows(0).Item("PCFDCM_CPAGO")
                                     Dim folioMacroM As Integer = dtinvoice.Rows(0).Item("FOLIO")
                                     TableHeaderName = macromBAL.GetHeaderTableName(idBook)
                                     If Not String.IsNullOrEmpty(TableHeaderName) Then
@@ -284,7 +284,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
     End Function
 
     ''' <summary>
-    ''' Any failure, including no matching row, is swallowed and gives an empty string. An empty
+    ''' No matching row gives an empty string; database errors reach the caller. An empty
     ''' NoControl returns an empty string with no query run.
     ''' </summary>
     Public Function GetFoliobyNoControl(BookId As String, NoControl As String, ConnString As String) As String
@@ -294,10 +294,15 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 Dim strQuery As String = $"SELECT folio FROM PCFDCM WHERE PCFDCM_ID = '{Replace(BookId, "'", "''")}' AND emrfc = '{Replace(NoControl, "'", "''")}'"
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(strQuery.ToString(), IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, Me.ConnectionString))
 
-                ' Throws when no row matches; the empty Catch turns that into an empty result.
-                Folio = dt.Rows(0)("FOLIO").ToString.Trim()
+                ' When no row matches, the result stays empty.
+                If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
+                    Folio = dt.Rows(0)("FOLIO").ToString.Trim()
+                End If
             End If
-        Catch
+        Catch ex As Exception
+            Dim msg As String = $"Error al obtener el folio por numero de control: {ex.Message}"
+            Console.WriteLine(msg)
+            Throw New Exception(msg)
         End Try
         Return Folio
     End Function
