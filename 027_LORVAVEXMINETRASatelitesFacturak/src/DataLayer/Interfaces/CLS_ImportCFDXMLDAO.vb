@@ -420,6 +420,7 @@ Namespace DataLayer.Interfaces
                 ' Runs against the system connection string from global configuration, not an
                 ' instance connection string, so GLOBAL.CONFIG must already be set.
                 SqlHelper.ExecuteNonQuery(m.td(), LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)
+                Return True
             Catch ex As Exception
 
                 Dim msg = String.Format("No se pudo crear la tabla de XML de importación de Comprobantes fiscales porque: {0}", ex.Message)
