@@ -260,8 +260,8 @@ Partial Public Class CLS_InterfaseBrararaDAO
                 ' link's company are read. For example, IdEmpresa 3 and LastFolio 1520 give
                 ' "Facturas.Nmero > 1520 and Empresa = 3". Note that placeholder {1} is LastFolio
                 ' and {0} is IdEmpresa.
-                m_StringBuilder.AppendLine(String.Format("WHERE Facturas.Status = 1 AND Serie.[Typ Doc] = 1 AND Facturas.Nmero > {1} and Empresa = {0} ", m_InterfaseConfigurationInfo.IdEmpresa, m_InterfaseConfigurationInfo.LastFolio))
-                m_StringBuilder.AppendLine("ORDER BY Facturas.Nmero DESC")
+                m_StringBuilder.AppendLine(String.Format("WHERE Facturas.Status = 1 AND Series.[Typ Doc] = 1 AND Facturas.Nmero > {1} and Empresa = {0} ", m_InterfaseConfigurationInfo.IdEmpresa, m_InterfaseConfigurationInfo.LastFolio))
+                m_StringBuilder.AppendLine("ORDER BY Facturas.Nmero ASC")
 
             Case CLS_InterfaseBrararaInfo.eBrararaMode.Brarara2
 
@@ -273,8 +273,8 @@ Partial Public Class CLS_InterfaseBrararaDAO
                 m_StringBuilder.AppendLine("")
                 m_StringBuilder.AppendLine("")
 
-                m_StringBuilder.AppendLine(String.Format("WHERE Facturas.Status = 1 AND Serie.[Typ Doc] = 1 AND Facturas.Nmero > {1} and Empresa = {0} ", m_InterfaseConfigurationInfo.IdEmpresa, m_InterfaseConfigurationInfo.LastFolio))
-                m_StringBuilder.AppendLine("ORDER BY Facturas.Nmero DESC")
+                m_StringBuilder.AppendLine(String.Format("WHERE Facturas.Status = 1 AND Series.[Typ Doc] = 1 AND Facturas.Nmero > {1} and Empresa = {0} ", m_InterfaseConfigurationInfo.IdEmpresa, m_InterfaseConfigurationInfo.LastFolio))
+                m_StringBuilder.AppendLine("ORDER BY Facturas.Nmero ASC")
 
         End Select
 
