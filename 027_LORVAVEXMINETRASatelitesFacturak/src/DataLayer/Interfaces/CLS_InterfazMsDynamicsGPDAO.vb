@@ -43,17 +43,14 @@ Public Class CLS_InterfazMsDynamicsGPDAO
         Dim MyDbSystem As String = oConfigDt.Rows(0).Item("SRV_DBSYSTEM").ToString.Trim
         Dim MyUser As String = oConfigDt.Rows(0).Item("SRV_USER").ToString.Trim
         Dim MyPassword As String = oConfigDt.Rows(0).Item("SRV_PASSWORD").ToString.Trim
-        ' Overwrites the global connection settings with the configured server before the check
-        ' and the insert.
-        PROCNASA.GLOBAL.CONFIG.Server = MyServer.Trim
-        PROCNASA.GLOBAL.CONFIG.Username = MyUser.Trim
-        PROCNASA.GLOBAL.CONFIG.PassConnectionString = MyPassword.Trim
-        PROCNASA.GLOBAL.CONFIG.DbSystem = MyDbSystem.Trim
-
-
-        ' Checked with the configured values before any SQL is built; a failed check throws "La
-        ' Conexion Actual No Existe" outside the Try.
+        ' Checked with the configured values before any SQL is built and before the global
+        ' settings are touched; a failed check throws outside the Try.
         If PROCNASA.DataAccess.SqlHelper.VerifyDatabaseConnection(MyServer, MyUser, MyPassword, MyDbSystem) Then
+            ' Overwrites the global connection settings with the configured server for the insert.
+            PROCNASA.GLOBAL.CONFIG.Server = MyServer.Trim
+            PROCNASA.GLOBAL.CONFIG.Username = MyUser.Trim
+            PROCNASA.GLOBAL.CONFIG.PassConnectionString = MyPassword.Trim
+            PROCNASA.GLOBAL.CONFIG.DbSystem = MyDbSystem.Trim
 
             Try
 
@@ -79,6 +76,11 @@ Public Class CLS_InterfazMsDynamicsGPDAO
                 Dim errorMsg As String = String.Format("Error al Importar el Comprobante = {0}", ex.Message)
                 Console.WriteLine(errorMsg)
                 Throw New Exception(errorMsg)
+            Finally
+                PROCNASA.GLOBAL.CONFIG.Server = ServerBackup
+                PROCNASA.GLOBAL.CONFIG.Username = UserBackup
+                PROCNASA.GLOBAL.CONFIG.PassConnectionString = PassBackup
+                PROCNASA.GLOBAL.CONFIG.DbSystem = DbSystemBACKUP
             End Try
         Else
             Throw New Exception("La Conexion Actual No Existe")
@@ -86,7 +88,7 @@ Public Class CLS_InterfazMsDynamicsGPDAO
     End Function
     ''' <summary>
     ''' Same insert as Guardar_MsDynamicsGP_CLT, except that it adds the fixed values '1' and '0'
-    ''' before the processed date and puts the global settings back in Finally.
+    ''' before the processed date.
     ''' </summary>
     Public Function Guardar_MsDynamicsGP_PRO(ByVal GenericSQLOperation As CLS_OperacionInfo, ByVal ComprobanteInfo As CLS_ComprobanteInfo) As Integer
 
@@ -105,15 +107,14 @@ Public Class CLS_InterfazMsDynamicsGPDAO
         Dim MyPassword As String = oConfigDt.Rows(0).Item("SRV_PASSWORD").ToString.Trim
 
 
-        'Assinging new Parameters
-        PROCNASA.GLOBAL.CONFIG.Server = MyServer.Trim
-        PROCNASA.GLOBAL.CONFIG.Username = MyUser.Trim
-        PROCNASA.GLOBAL.CONFIG.PassConnectionString = MyPassword.Trim
-        PROCNASA.GLOBAL.CONFIG.DbSystem = MyDbSystem.Trim
-
-        ' The restore runs only inside the Try. When this check fails, the Else branch throws with
-        ' the configured settings still in the globals.
+        ' The global settings are assigned only once this check has passed, and the Finally
+        ' below restores them.
         If PROCNASA.DataAccess.SqlHelper.VerifyDatabaseConnection(MyServer, MyUser, MyPassword, MyDbSystem) Then
+            'Assinging new Parameters
+            PROCNASA.GLOBAL.CONFIG.Server = MyServer.Trim
+            PROCNASA.GLOBAL.CONFIG.Username = MyUser.Trim
+            PROCNASA.GLOBAL.CONFIG.PassConnectionString = MyPassword.Trim
+            PROCNASA.GLOBAL.CONFIG.DbSystem = MyDbSystem.Trim
 
             Try
                 'Assign Params Values
