@@ -65,14 +65,14 @@ Public Class CLS_InterfazStoreProcedureDAO
 
     ''' <summary>
     ''' Same as the other GetDocumentId methods but for the "InterfazStoreProcCfg" header table. The
-    ''' book name is resolved on Me.ConnectionString.
+    ''' book name is resolved on SystemConnectionString.
     ''' </summary>
     Public Function GetDocumentId() As Integer
         Dim Result As Integer
 
         Try
             Dim tableName As String
-            Dim ConfigBookAdapter As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
+            Dim ConfigBookAdapter As New CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
             tableName = ConfigBookAdapter.GetHeaderTableName(BookName)
 
             If Not String.IsNullOrEmpty(tableName) Then
@@ -82,7 +82,7 @@ Public Class CLS_InterfazStoreProcedureDAO
                 sql_OS.AppendLine(String.Format("SELECT  MAX({0}_ID) AS MAX_ID FROM {0}", tableName))
                 sql_OS.AppendLine("GO")
                 sql_OS.AppendLine("INSERT INTO TRX_BITACORA (BTC_CATALOGO_ID,BTC_CREATEBY,BTC_CREATEON,BTC_DESCRIPCION,BTC_TIPO,BTC_REFTYPE,BTC_DOCUMENT_ID) VALUES ")
-                sql_OS.AppendLine("((SELECT ID FROM CONFIGBOOK WHERE BOOKNAME='" & tableName & "'),'USR',GETDATE(),'',-1,'TRXN',(SELECT MAX(CMP_ID) AS MAX_ID FROM  " & tableName & "))")
+                sql_OS.AppendLine("((SELECT ID FROM CONFIGBOOK WHERE BOOKNAME='" & tableName & "'),'USR',GETDATE(),'',-1,'TRXN',(SELECT MAX(" & tableName & "_ID) AS MAX_ID FROM  " & tableName & "))")
                 Result = CInt(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(sql_OS.ToString, PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
             Else
                 Throw New Exception(String.Format("El objeto {0} no Existe", BookName))
