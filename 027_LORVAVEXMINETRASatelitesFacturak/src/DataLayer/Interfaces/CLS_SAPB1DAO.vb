@@ -41,7 +41,8 @@ Namespace DataLayer.Interfaces
         Public Function ImportDocuments() As Integer
             Dim TotalInvoices As Integer = ImportInvoices()
             Dim TotalCreditNotes As Integer = -1
-            ImportCreditNotes()
+            TotalCreditNotes = ImportCreditNotes()
+            Return TotalInvoices + TotalCreditNotes
         End Function
 
         Public Function ImportInvoices() As Integer
@@ -49,8 +50,8 @@ Namespace DataLayer.Interfaces
                 AddInterfaseParams()
 
                 Dim CurrentId As Object = SqlHelper.ExecuteScalar("SELECT IdLast FROM tblLastIdSistemaExterno WITH (XLOCK) WHERE TipoComprobante = 'FE'", InterfaseConnString)
-                Dim sFormatoSQLCommand As String = "SELECT F.DocNum, F.DocEntry, F.DocDate, C.LicTradNum, F.CardName, CASE WHEN F.PaidToDate > 0 THEN 'PUE' ELSE 'PPD' END AS MetodoPago, F.NumAtCard, F.DocTotal, F.TaxDate U_TipoComprobante, TipoCambio = CASE WHEN F.DocTotal = F.DocTotalFC THEN 1 ELSE F.DocTotal / F.DocTotalFC END FROM OINV F INNER JOIN OCRD C ON C.CardCode = F.CardCode WHERE F.DocNum > {0} AND SeriesName  NOT IN ('CM', 'NC') ORDER BY F.DocNum"
-                Dim SqlComand = String.Format(sFormatoSQLCommand, IIf(CurrentId IsNot Nothing AndAlso Not IsDBNull(CurrentId) AndAlso IsNumeric(CurrentId), String.Format("{0}", CurrentId), String.Empty))
+                Dim sFormatoSQLCommand As String = "SELECT F.DocNum, F.DocEntry, F.DocDate, C.LicTradNum, F.CardName, CASE WHEN F.PaidToDate > 0 THEN 'PUE' ELSE 'PPD' END AS MetodoPago, F.NumAtCard, F.DocTotal, F.VatSum, F.DiscSum AS TotalDiscount, F.TaxDate U_TipoComprobante, TipoCambio = CASE WHEN F.DocTotal = F.DocTotalFC THEN 1 ELSE F.DocTotal / F.DocTotalFC END FROM OINV F INNER JOIN OCRD C ON C.CardCode = F.CardCode WHERE F.DocNum > {0} AND SeriesName  NOT IN ('CM', 'NC') ORDER BY F.DocNum"
+                Dim SqlComand = String.Format(sFormatoSQLCommand, IIf(CurrentId IsNot Nothing AndAlso Not IsDBNull(CurrentId) AndAlso IsNumeric(CurrentId), String.Format("{0}", CurrentId), "0"))
                 Dim dtFacturas As DataTable = SqlHelper.ExecuteDatatable(SqlComand, SAPConnectionString)
                 If dtFacturas IsNot Nothing Then
                     If dtFacturas.Rows.Count > 0 Then
@@ -86,7 +87,7 @@ Namespace DataLayer.Interfaces
                                 sInsertHeader.AppendLine(";SELECT SCOPE_IDENTITY()")
                                 Dim FacturakId As Integer = SqlHelper.ExecuteScalar(sInsertHeader.ToString, InterfaseConnString)
 
-                                Dim dtFacturasDetalle As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT L.Quantity, L.PriceBefDi,  L.DiscPrcnt ,L.LineTotal, L.TaxCode, U_LORVAVEX_C_Impuesto_PN, U_LORVAVEX_Impuesto_Importe = CASE WHEN U_LORVAVEX_Impuesto_Importe = 0  THEN U_LORVAVEX_Impuesto_Retenido  WHEN U_LORVAVEX_Impuesto_Retenido = 0 THEN U_LORVAVEX_Impuesto_Importe END FROM INV1 L WHERE L.DocEntry = {0}", Factura("DocEntry")), SAPConnectionString)
+                                Dim dtFacturasDetalle As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT L.Quantity, L.PriceBefDi,  L.DiscPrcnt ,L.LineTotal, L.VatSum, L.TaxCode, U_LORVAVEX_C_Impuesto_PN, U_LORVAVEX_Impuesto_Importe = CASE WHEN U_LORVAVEX_Impuesto_Importe = 0  THEN U_LORVAVEX_Impuesto_Retenido  WHEN U_LORVAVEX_Impuesto_Retenido = 0 THEN U_LORVAVEX_Impuesto_Importe END FROM INV1 L WHERE L.DocEntry = {0}", Factura("DocEntry")), SAPConnectionString)
                                 If dtFacturasDetalle IsNot Nothing Then
                                     If dtFacturasDetalle.Rows.Count > 0 Then
                                         Dim Concepto As DataRow
@@ -140,8 +141,8 @@ Namespace DataLayer.Interfaces
                 AddInterfaseParams()
 
                 Dim CurrentId As Object = SqlHelper.ExecuteScalar("SELECT IdLast FROM tblLastIdSistemaExterno WITH (XLOCK) WHERE TipoComprobante = 'NC'", InterfaseConnString)
-                Dim sFormatoSQLCommand As String = "SELECT F.DocNum, F.DocEntry, F.DocDate, C.LicTradNum, F.CardName, CASE WHEN F.PaidToDate > 0 THEN 'PUE' ELSE 'PPD' END AS MetodoPago, F.NumAtCard, F.DocTotal, F.TaxDate U_TipoComprobante, TipoCambio = CASE WHEN F.DocTotal = F.DocTotalFC THEN 1 ELSE F.DocTotal / F.DocTotalFC END FROM OINV F INNER JOIN OCRD C ON C.CardCode = F.CardCode WHERE F.DocNum > {0} AND SeriesName IN ('CM') ORDER BY F.DocNum"
-                Dim SqlComand = String.Format(sFormatoSQLCommand, IIf(CurrentId IsNot Nothing AndAlso Not IsDBNull(CurrentId) AndAlso IsNumeric(CurrentId), String.Format("{0}", CurrentId), String.Empty))
+                Dim sFormatoSQLCommand As String = "SELECT F.DocNum, F.DocEntry, F.DocDate, C.LicTradNum, F.CardName, CASE WHEN F.PaidToDate > 0 THEN 'PUE' ELSE 'PPD' END AS MetodoPago, F.NumAtCard, F.DocTotal, F.VatSum, F.DiscSum AS TotalDiscount, F.TaxDate U_TipoComprobante, TipoCambio = CASE WHEN F.DocTotal = F.DocTotalFC THEN 1 ELSE F.DocTotal / F.DocTotalFC END FROM OINV F INNER JOIN OCRD C ON C.CardCode = F.CardCode WHERE F.DocNum > {0} AND SeriesName IN ('CM') ORDER BY F.DocNum"
+                Dim SqlComand = String.Format(sFormatoSQLCommand, IIf(CurrentId IsNot Nothing AndAlso Not IsDBNull(CurrentId) AndAlso IsNumeric(CurrentId), String.Format("{0}", CurrentId), "0"))
                 Dim dtFacturas As DataTable = SqlHelper.ExecuteDatatable(SqlComand, SAPConnectionString)
                 If dtFacturas IsNot Nothing Then
                     If dtFacturas.Rows.Count > 0 Then
@@ -177,7 +178,7 @@ Namespace DataLayer.Interfaces
                                 sInsertHeader.AppendLine(";SELECT SCOPE_IDENTITY()")
                                 Dim FacturakId As Integer = SqlHelper.ExecuteScalar(sInsertHeader.ToString, InterfaseConnString)
 
-                                Dim dtFacturasDetalle As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT L.Quantity, L.PriceBefDi,  L.DiscPrcnt ,L.LineTotal, L.TaxCode, U_LORVAVEX_C_Impuesto_PN, U_LORVAVEX_Impuesto_Importe = CASE WHEN U_LORVAVEX_Impuesto_Importe = 0  THEN U_LORVAVEX_Impuesto_Retenido  WHEN U_LORVAVEX_Impuesto_Retenido = 0 THEN U_LORVAVEX_Impuesto_Importe END FROM INV1 L WHERE L.DocEntry = {0}", Factura("DocEntry")), SAPConnectionString)
+                                Dim dtFacturasDetalle As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT L.Quantity, L.PriceBefDi,  L.DiscPrcnt ,L.LineTotal, L.VatSum, L.TaxCode, U_LORVAVEX_C_Impuesto_PN, U_LORVAVEX_Impuesto_Importe = CASE WHEN U_LORVAVEX_Impuesto_Importe = 0  THEN U_LORVAVEX_Impuesto_Retenido  WHEN U_LORVAVEX_Impuesto_Retenido = 0 THEN U_LORVAVEX_Impuesto_Importe END FROM INV1 L WHERE L.DocEntry = {0}", Factura("DocEntry")), SAPConnectionString)
                                 If dtFacturasDetalle IsNot Nothing Then
                                     If dtFacturasDetalle.Rows.Count > 0 Then
                                         Dim Concepto As DataRow
@@ -237,7 +238,7 @@ Namespace DataLayer.Interfaces
                     TipoComprobante = "NC"
                 End If
 
-                Dim sTableComFiscal As New System.Text.StringBuilder(String.Format("UPDATE {0} SET U_MINETRA_FE_Serie= '{1}',U_MINETRA_FE_Folio= '{2}'", TipoComprobante, Replace(String.Format("{0}", Comprobante.FolioSeries), "'", "''"), Replace(String.Format("{0}", Comprobante.FolioNumber), "'", "''")))
+                Dim sTableComFiscal As New System.Text.StringBuilder(String.Format("UPDATE {0} SET U_MINETRA_FE_Serie= '{1}',U_MINETRA_FE_Folio= '{2}'", "OINV", Replace(String.Format("{0}", Comprobante.FolioSeries), "'", "''"), Replace(String.Format("{0}", Comprobante.FolioNumber), "'", "''")))
                 sTableComFiscal.Append(String.Format(" WHERE DocNum = {0}", GenericSQLOperation.NumeroControl))
                 SqlHelper.ExecuteNonQuery(sTableComFiscal.ToString, SAPConnectionString)
             Catch ex As Exception
