@@ -49,6 +49,7 @@ Namespace DataLayer.Interfaces
                         For Each CurrentFile In CurrentFiles
                             DirectoryInfoFile = New FileInfo(CurrentFile)
                             src = Nothing
+                            CurrrentOperation = Nothing
 
                             Try
                                 ' The extension is compared ignoring case. Files that do not match
@@ -337,10 +338,10 @@ Namespace DataLayer.Interfaces
                 header.Add(key, value)
             End While
 
-            While Not source.EndOfStream
+            While sbuffer IsNot Nothing
 
-                ' Each line is handled before the next ReadLine, so the last line of the file
-                ' never reaches this block.
+                ' The loop runs until ReadLine returns Nothing, so the last line of the file is
+                ' handled here too.
                 If Not sbuffer.Substring(1, 1) = p.a(917068262) And Not sbuffer.Substring(sbuffer.Length - 1, 1) = p.a(917068286) Then
                     items = sbuffer.Split(";"c)
 
@@ -377,11 +378,6 @@ Namespace DataLayer.Interfaces
 
                 sbuffer = source.ReadLine
             End While
-
-            ' Its second field becomes Importe of the last detail, whatever its field name. If the
-            ' file ends before any item heading, Detail is Nothing and this throws.
-            items = sbuffer.Split(";"c)
-            Detail.Importe = GetDecimalValue(items, 1)
 
             ' GetOperationData is the implicit return variable and is never assigned, so this
             ' always returns 0.
