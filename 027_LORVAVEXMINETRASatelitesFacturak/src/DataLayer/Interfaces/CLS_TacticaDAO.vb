@@ -76,6 +76,7 @@ Public Class CLS_TacticaDAO
         sql.AppendFormat("' ' as Cli_Clave, ", "")
         sql.AppendFormat("' ' , ")
         sql.AppendFormat("Vd_Clave, ", "")
+        sql.AppendFormat("VD.Vd_Factura, ", "")
         sql.AppendFormat("Vd_Nombre, ", "")
         sql.AppendFormat("Vd_Calle, ", "")
         sql.AppendFormat("Vd_NumExt, ", "")
@@ -203,6 +204,7 @@ Public Class CLS_TacticaDAO
             ' LastFolio is late-bound into the Integer parameter of QueryEncabezado, and a value
             ' that does not convert ends in the outer handler.
             LastFolio = SqlHelper.ExecuteScalar("Select Max(LastFolio) as LastFolio from LogImportFacturas", Me.InterfaseConnString)
+            If LastFolio Is Nothing OrElse IsDBNull(LastFolio) Then LastFolio = 0
             Dim dtTactica As DataTable
             dtTactica = SqlHelper.ExecuteDatatable(Me.QueryEncabezado(LastFolio), Me.TacticaConnectionString)
             ' With Nothing or no rows, nothing is imported and no message is recorded.
@@ -254,7 +256,7 @@ Public Class CLS_TacticaDAO
                             Dim dtDetalle As DataTable
                             ' This header field is written into every line row as the literal
                             ' UUID_Rel.
-                            dtDetalle = SqlHelper.ExecuteDatatable(Me.QueryDetalle(drTacticaEncabezado.Item("Prod_Precio").ToString), Me.TacticaConnectionString)
+                            dtDetalle = SqlHelper.ExecuteDatatable(Me.QueryDetalle(drTacticaEncabezado.Item("Prod_Precio").ToString), New Hashtable From {{"@Vdfl_Factura", drTacticaEncabezado("Vd_Factura")}}, Me.TacticaConnectionString, 90)
                             Dim InsertDetalle As String
                             ' With Nothing or no rows, the header stays without lines and no
                             ' message is recorded.
