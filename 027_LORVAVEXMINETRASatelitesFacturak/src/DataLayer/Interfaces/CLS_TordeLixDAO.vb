@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Collections.Generic
 
 Imports System.Text
 Imports LORVAVEX.MINETRA.Satelites.FacturaK.DataLayer.Interfaces
@@ -37,8 +38,8 @@ Partial Public Class CLS_TordeLixDAO
             Dim filesPedimentosSplited() As String
 
             Dim FileInfoEnc As FileInfo
-            ' Declared outside the file loop. When no detail line matches a customs row, indice
-            ' keeps its previous value, or 0 at the start.
+            ' Declared outside the file loop. It is reset for each customs row, and -1 means no
+            ' detail line matched.
             Dim indice As Decimal
 
             'Leer archivos txt del directorio 
@@ -56,7 +57,7 @@ Partial Public Class CLS_TordeLixDAO
                         ' GetFiles with a three-letter extension pattern also returns longer
                         ' extensions that start with TXT. This exact, case-insensitive check drops
                         ' them.
-                        If String.Compare(FileInfoEnc.Extension, ".TXT", True) = 0 Then
+                        If String.Compare(FileInfoEnc.Extension, ".TXT", True) = 0 AndAlso FileInfoEnc.Name.Contains("_1") Then
 
                             FilePath = FileInfoEnc.FullName
                             ' Replace changes every "_1" in the full path, folders included. If a
@@ -76,6 +77,7 @@ Partial Public Class CLS_TordeLixDAO
                                     End If
 
                                     If filesEncabezadoSplited IsNot Nothing And filesEncabezadoSplited.Length > 0 Then
+                                        Dim operacionesArchivo As New List(Of CLS_InterfaseGenericOperationInfo)
                                         For Each fileLine As String In filesEncabezadoSplited
 
                                             ' This is a plain comma split, so a quoted field
@@ -291,8 +293,8 @@ Partial Public Class CLS_TordeLixDAO
                                             ' This must run after the detail loop, because the
                                             ' loop matches lines on the original FolioNumber. The
                                             ' folio becomes column 12 of the first matched line.
-                                            ' With no matched line, Item(0) throws, and header
-                                            ' lines already inserted from this file stay stored.
+                                            ' With no matched line, Item(0) throws, and no header
+                                            ' line from this file is inserted.
                                             operationImportedInfo.FolioNumber = CStr(operationImportedInfo.Detalle.Item(0).ExtraNumerico2)
 
 
@@ -310,6 +312,7 @@ Partial Public Class CLS_TordeLixDAO
                                                     ' column 4.
                                                     If qryPedimento2 IsNot Nothing AndAlso qryPedimento2.Count > 0 AndAlso operationImportedInfo.NumeroControl = GetCellValue(qryPedimento2, 2) Then
                                                         Dim contador As Integer = 0
+                                                        indice = -1
                                                         For Each newOperationDetail3 As CLS_OperacionDetalleInfo In operationImportedInfo.Detalle
                                                             If newOperationDetail3.ExtraNumerico1 = GetDecimalValue(qryPedimento2, 4) Then
                                                                 indice = contador
@@ -317,6 +320,7 @@ Partial Public Class CLS_TordeLixDAO
                                                             End If
                                                             contador = contador + 1
                                                         Next
+                                                        If indice < 0 Then Continue For
 
                                                         Dim operationDetailObject As CLS_OperacionDetalleInfo =
                                                                 operationImportedInfo.Detalle.Item(CInt(indice))
@@ -381,8 +385,11 @@ Partial Public Class CLS_TordeLixDAO
 
                                                 Next
                                             End If
-                                            'Importar las operación.
-                                            Insert(operationImportedInfo)
+                                            operacionesArchivo.Add(operationImportedInfo)
+                                        Next
+                                        'Importar las operación.
+                                        For Each operacionArchivo As CLS_InterfaseGenericOperationInfo In operacionesArchivo
+                                            Insert(operacionArchivo)
                                         Next
                                     End If
                                 End If
