@@ -19,7 +19,7 @@ Namespace DataLayer.Interfaces
         ''' Imports every .txt invoice file, then .pag payment files, from the configured input
         ''' folder. Nothing runs without a configuration or input directory. Each file fails on its
         ''' own without stopping the others. Errors outside the per-file handlers, such as an
-        ''' unreadable directory, end the run with no message.
+        ''' unreadable directory, end the run and are reported through SetNewMensaje.
         ''' </summary>
         Public Sub ImportDocuments()
             Dim ImporFolder As String
@@ -311,13 +311,15 @@ Namespace DataLayer.Interfaces
                                         Dim ErrorMessage As String = "Error en el archivo (Importación): " + fileInfo.Name + vbNewLine + ex.Message
                                         Dim exCfdi As New CoreException(ex.Message, ErrorMessage)
 
-                                        ' Recomputes the archive folder with the current time. It
-                                        ' falls back to no folio level when the folio would leave
-                                        ' Documentos.
-                                        ImporFolder = String.Format("{0}Documentos\{1}\{2}\Importados\{3}\", LORVAVEX.EVRERA.Funciones.mod_path_(gSystemConfig.InputDirectory), Format(Now(), "yyyyMMdd"), Format(Now(), "HHmmss"), FolioSerie)
+                                        ' Recomputes the archive folder with the current time unless
+                                        ' the file is already in it. It falls back to no folio level
+                                        ' when the folio would leave Documentos.
+                                        If String.IsNullOrEmpty(ImporFolder) OrElse Not File.Exists(ImporFolder & Path.GetFileName(FilePath)) Then
+                                            ImporFolder = String.Format("{0}Documentos\{1}\{2}\Importados\{3}\", LORVAVEX.EVRERA.Funciones.mod_path_(gSystemConfig.InputDirectory), Format(Now(), "yyyyMMdd"), Format(Now(), "HHmmss"), FolioSerie)
 
-                                        If Not IsInsideFolder(LORVAVEX.EVRERA.Funciones.mod_path_(gSystemConfig.InputDirectory) & "Documentos\", ImporFolder) Then
-                                            ImporFolder = String.Format("{0}Documentos\{1}\{2}\Importados\{3}\", LORVAVEX.EVRERA.Funciones.mod_path_(gSystemConfig.InputDirectory), Format(Now(), "yyyyMMdd"), Format(Now(), "HHmmss"), String.Empty)
+                                            If Not IsInsideFolder(LORVAVEX.EVRERA.Funciones.mod_path_(gSystemConfig.InputDirectory) & "Documentos\", ImporFolder) Then
+                                                ImporFolder = String.Format("{0}Documentos\{1}\{2}\Importados\{3}\", LORVAVEX.EVRERA.Funciones.mod_path_(gSystemConfig.InputDirectory), Format(Now(), "yyyyMMdd"), Format(Now(), "HHmmss"), String.Empty)
+                                            End If
                                         End If
 
                                         ' Error folders are keyed by time of day and folio only,
@@ -637,7 +639,7 @@ Namespace DataLayer.Interfaces
                 End If
 
             Catch ex As Exception
-
+                SetNewMensaje("Error en la importación: " + ex.Message)
             End Try
 
         End Sub
