@@ -232,8 +232,7 @@ Partial Public Class CLS_VelrazoDAO
                     Throw New Exception("No se ha definido la ruta de los archivos a Importar...")
                 End If
             Else
-                ' In a Visual Basic string "\n" is a literal backslash and n, not a line break.
-                Throw New Exception("El Archivo de Configuracion no ha sido localizado, \n Consulte con su Administrador")
+                Throw New Exception("El Archivo de Configuracion no ha sido localizado, " & vbCrLf & " Consulte con su Administrador")
             End If
         Catch ex As Exception
             Dim msg As String = String.Format("Error al prcoesar el documento: '{0}'.", ex.Message)
@@ -254,10 +253,10 @@ Partial Public Class CLS_VelrazoDAO
             If GenericSQLOperation IsNot Nothing AndAlso Comprobante IsNot Nothing Then
 
                 Dim folder As String = String.Format("{0}", Funciones.mod_path_(gSystemConfig.OutputDirectory))
-                ' The name is "!FACTUR|P|", then NumeroControl up to its first "-", then
+                ' The name is the output folder, then NumeroControl up to its first "-", then
                 ' FolioNumber without its first two characters. A NumeroControl with no "-" or a
                 ' FolioNumber shorter than two characters throws here.
-                Dim folderNumeroControl As String = String.Format("!FACTUR|P|{2}|{3}", folder, "|", GenericSQLOperation.NumeroControl.Substring(0, GenericSQLOperation.NumeroControl.IndexOf("-")), Comprobante.FolioNumber.Substring(2, Comprobante.FolioNumber.Length - 2))
+                Dim folderNumeroControl As String = String.Format("{0}{2}{3}", folder, "|", GenericSQLOperation.NumeroControl.Substring(0, GenericSQLOperation.NumeroControl.IndexOf("-")), Comprobante.FolioNumber.Substring(2, Comprobante.FolioNumber.Length - 2))
 
                 ' Creates the file or overwrites an existing one with the same name.
                 Using sb As StreamWriter = New StreamWriter(String.Format("{0}.txt", folderNumeroControl))
@@ -319,6 +318,7 @@ Partial Public Class CLS_VelrazoDAO
             Console.WriteLine(msg)
             Throw New Exception(msg)
         End Try
+        Return intResult
     End Function
 
 #Region "Funciones Publicas"
