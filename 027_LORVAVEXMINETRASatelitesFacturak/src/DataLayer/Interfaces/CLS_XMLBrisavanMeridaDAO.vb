@@ -625,13 +625,13 @@ Namespace DataLayer.Interfaces
                 If InStr(ArticuloInfo.Descripcion.Trim.ToLower, "i.v.a", CompareMethod.Binary) > 0 Then
                     Factura.ExtraNumerico2 += ArticuloInfo.Importe
                     Return True
-                ElseIf InStr("1PON LA PROPINA QUE USTED D", ArticuloInfo.Codigo.Trim, CompareMethod.Binary) > 0 OrElse ArticuloInfo.Observaciones6.Trim = "Servicio" Then
+                ElseIf InStr(ArticuloInfo.Codigo.Trim, "1PON LA PROPINA QUE USTED D", CompareMethod.Binary) > 0 OrElse ArticuloInfo.Observaciones6.Trim = "Servicio" Then
                     ArticuloInfo.Importe = ArticuloInfo.Importe
                     ArticuloInfo.IvaPorciento = Factura.TasaIva
                     ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
                     Factura.ISHImporte += ArticuloInfo.Importe * CDec(Factura.ISHPorciento / 100)
                     Return False
-                ElseIf InStr("0431", ArticuloInfo.Codigo.Trim, CompareMethod.Binary) > 0 Then
+                ElseIf InStr(ArticuloInfo.Codigo.Trim, "0431", CompareMethod.Binary) > 0 Then
                     ArticuloInfo.Importe = ArticuloInfo.Importe
                     ArticuloInfo.IvaPorciento = Factura.TasaIva
                     ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
@@ -741,7 +741,7 @@ Namespace DataLayer.Interfaces
             Dim strReadTextTmp As String
             Try
                 If Not String.IsNullOrEmpty(FileName) AndAlso System.IO.File.Exists(FileName) Then
-                    Using mStream As New System.IO.StreamReader(FileName, System.Text.Encoding.UTF8)
+                    Using mStream As New System.IO.StreamReader(FileName, If(Encoding, System.Text.Encoding.UTF8))
                         strReadTextTmp = mStream.ReadToEnd
                     End Using
                     If InStr(strReadTextTmp, "ISO-8859-1") <> 0 Then
