@@ -139,10 +139,7 @@ Partial Public Class CLS_XMLDalmeLinDelCarmenDAO
       Else
         Dim elQuery As New StringBuilder
         ' CODE is NUMBER(1,0), a single digit from -9 to 9.
-        elQuery.AppendLine(String.Format("CREATE TABLE {0} ( ", filterTable))
-        elQuery.AppendLine(String.Format(" CODE NUMBER(1,0)     NOT NULL ", filterTable))
-        elQuery.AppendLine(" ) ")
-        elQuery.AppendLine("  GRANT SELECT ON MAESTRAUSER.""MINETRA_SAT_FACTURAS"" TO MAESTRAUSER")
+        elQuery.AppendLine(String.Format("SELECT ISNULL(MAX(CODE), 0) FROM {0} ", filterTable))
 
         Dim laFila As Integer = SqlHelper.ExecuteScalar(elQuery.ToString, CONFIG.SystemConnectionString)
 
