@@ -44,12 +44,12 @@ Partial Public Class CLS_XMLPelriViaDAO
                 fi = New FileInfo(FileName)
                 Dim XMLOriginal As String = FileName
                 Dim FolioFactura As String = String.Empty
-                'leer archivo
-                Dim xmlObject = Comprobante.Deserialize(CLS_Xml.GetXMLString(XMLOriginal, FolioFactura))
-
-                objetoComprobante = xmlObject
-
                 Try
+                  'leer archivo
+                  Dim xmlObject = Comprobante.Deserialize(CLS_Xml.GetXMLString(XMLOriginal, FolioFactura))
+
+                  objetoComprobante = xmlObject
+
                   ' A file that deserializes to Nothing is skipped and left in the input folder.
                   If Not objetoComprobante Is Nothing Then
                     NumeroControl = objetoComprobante.folio
@@ -80,7 +80,7 @@ Partial Public Class CLS_XMLPelriViaDAO
                       If elComprobanteExtra Is Nothing Then
                         .Moneda = "PESOS"
                       Else
-                        .Moneda = IIf(elComprobanteExtra.tipoMoneda.Trim.ToUpper = "DOL", "PESOS", "DÓLARES")
+                        .Moneda = IIf(elComprobanteExtra.tipoMoneda.Trim.ToUpper = "DOL", "DÓLARES", "PESOS")
                       End If
 
                       .NumeroControl = NumeroControl
@@ -137,8 +137,8 @@ Partial Public Class CLS_XMLPelriViaDAO
                       .Receptor.RazonSocial = objetoComprobante.Receptor(0).nombre
 
                       .Receptor.DomicilioFical.Calle = objetoComprobante.Receptor(0).Domicilio(0).calle
-                      ' Val drops leading zeros, e.g. "01234" is stored as "1234".
-                      .Receptor.DomicilioFical.CodigoPostal = CStr(Val(objetoComprobante.Receptor(0).Domicilio(0).codigoPostal))
+                      ' The postal code is stored as given, e.g. "01234" stays "01234".
+                      .Receptor.DomicilioFical.CodigoPostal = objetoComprobante.Receptor(0).Domicilio(0).codigoPostal
                       .Receptor.DomicilioFical.Colonia = objetoComprobante.Receptor(0).Domicilio(0).colonia
                       .Receptor.DomicilioFical.Estado = objetoComprobante.Receptor(0).Domicilio(0).estado
                       .Receptor.DomicilioFical.Localidad = String.Empty
@@ -189,11 +189,11 @@ Partial Public Class CLS_XMLPelriViaDAO
                         File.Delete(RutaMover)
                       End If
 
-                      ' The file is moved before Insert, so if Insert throws the file already sits
-                      ' in the dated folder.
-                      File.Move(FileName, String.Format("{0}{1}", Funciones.mod_path_(errorMoverArchivo), fi.Name))
-
+                      ' The file is moved after Insert, so if Insert throws the file still sits
+                      ' in the input folder.
                       Insert(elComprobante)
+
+                      File.Move(FileName, String.Format("{0}{1}", Funciones.mod_path_(errorMoverArchivo), fi.Name))
 
                     End With
 
@@ -201,7 +201,7 @@ Partial Public Class CLS_XMLPelriViaDAO
                 Catch ex As Exception
                   Dim mensajeError As String = "Error al Importar el Archivo = " & FileName & " - " & ex.Message
                   ex = New CoreException(ex.Message, mensajeError)
-                  CoreException.CoreException_MoverArchivosImportacion_AError(FileName, errorMoverArchivo)
+                  CoreException.CoreException_MoverArchivosImportacion_AError(fi.Name, errorMoverArchivo)
                   CoreException.CoreException_EnviarCorreoError("Error al Importar el Archivo = " & FileName, String.Empty)
                   SetNewMensaje(mensajeError)
                 End Try
