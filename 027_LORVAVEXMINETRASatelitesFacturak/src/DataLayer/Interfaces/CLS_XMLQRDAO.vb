@@ -461,9 +461,9 @@ Namespace DataLayer.Interfaces
                                     Dim sSerieFolio As String
                                     Dim objetcsr As String = String.Empty
 
-                                    objectDocument = cfdv2_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(partXml, objetcsr))
-
                                     Try
+                                        objectDocument = cfdv2_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(partXml, objetcsr))
+
                                         If objectDocument IsNot Nothing Then
                                             Dim strLastFolio = objectDocument.folio
                                             ' A document without serie gets an empty serie, which
@@ -565,9 +565,9 @@ Namespace DataLayer.Interfaces
                                                 .Receptor.Rfc = objectDocument.Receptor.rfc
                                                 .Receptor.RazonSocial = objectDocument.Receptor.nombre
                                                 .Receptor.DomicilioFical.Calle = objectDocument.Receptor.Domicilio.calle
-                                                ' Passing the postal code through Val drops leading
-                                                ' zeros: "01234" is stored as "1234".
-                                                .Receptor.DomicilioFical.CodigoPostal = CStr(Val(objectDocument.Receptor.Domicilio.codigoPostal))
+                                                ' The postal code is copied as text, so leading
+                                                ' zeros are kept: "01234" is stored as "01234".
+                                                .Receptor.DomicilioFical.CodigoPostal = objectDocument.Receptor.Domicilio.codigoPostal
                                                 .Receptor.DomicilioFical.Colonia = objectDocument.Receptor.Domicilio.colonia
                                                 .Receptor.DomicilioFical.Estado = objectDocument.Receptor.Domicilio.estado
                                                 .Receptor.DomicilioFical.Localidad = objectDocument.Receptor.Domicilio.localidad
