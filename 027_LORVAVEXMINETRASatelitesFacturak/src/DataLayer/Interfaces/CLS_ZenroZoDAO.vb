@@ -188,7 +188,7 @@ Namespace DataLayer.Interfaces
                                                                     ' holds for the other CDec keys.
                                                                     objTemp.Paridad = CDec(GetStringValue(lsCadena, 1))
                                                                 Case MCP_MONEDA
-                                                                    objTemp.Moneda = IIf(GetStringValue(lsCadena, 1) = MCP_MONEDA_DOLARES, CURRENCY_COIN_NACIONALES, CURRENCY_COIN_DOLARES)
+                                                                    objTemp.Moneda = IIf(GetStringValue(lsCadena, 1) = MCP_MONEDA_DOLARES, CURRENCY_COIN_DOLARES, CURRENCY_COIN_NACIONALES)
                                                                 Case MCP_SUCURSAL
                                                                     Dim lsConfig As List(Of CLS_ConfiguracionInfo) = CLS_ConfiguracionBAL.GetProjectConfigurationList
                                                                     Dim pCfg As CLS_ConfiguracionInfo
