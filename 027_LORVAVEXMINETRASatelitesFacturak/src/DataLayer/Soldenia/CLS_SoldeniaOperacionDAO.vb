@@ -234,9 +234,8 @@ Namespace DataLayer.Soldenia
 
         ''' <summary>
         ''' Despite its name, this filters on NUMMAT, not on series and folio. A header matches when
-        ''' its NUMMAT equals OperacionInfo.Observaciones1 or is empty. Only the row with the
-        ''' highest NUMFOL is loaded, so an unrelated header with an empty NUMMAT can be returned if
-        ''' its folio is higher. Returns Nothing when no row matches.
+        ''' its NUMMAT equals OperacionInfo.Observaciones1. Only the matching row with the
+        ''' highest NUMFOL is loaded. Returns Nothing when no row matches.
         ''' </summary>
         Public Function GetOperacionBySerieFolio(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionInfo As CLS_OperacionInfo) As CLS_OperacionInfo
             Dim result As CLS_OperacionInfo = Nothing
@@ -253,7 +252,7 @@ Namespace DataLayer.Soldenia
                 ' NUMMAT is empty.
                 Dim sql As String = String.Format("SELECT * " & _
                     "FROM {0} " & _
-                    "WHERE NUMMAT IN ('', '{1}') " & _
+                    "WHERE NUMMAT = '{1}' " & _
                     "ORDER BY NUMFOL DESC", tableHeaderName, Replace(OperacionInfo.Observaciones1, "'", "''"))
 
                 ' ExecuteDatatable may give Nothing, which is treated the same as an empty result.
@@ -299,14 +298,14 @@ Namespace DataLayer.Soldenia
                         result.Receptor.DomicilioFical.Calle = rowOper("Receptor_DomFisc_Calle").ToString
                         result.Receptor.DomicilioFical.noExterior = rowOper(CONST_Receptor_DomFisc_NumExt).ToString
                         result.Receptor.DomicilioFical.noInterior = rowOper(CONST_Receptor_DomFisc_NumInt).ToString
-                        result.Receptor.DomicilioFical.Referencia = rowOper("Receptor_DomFisc_ClaveCliente").ToString
+                        result.Receptor.ClaveCliente = rowOper("Receptor_DomFisc_ClaveCliente").ToString
                         result.Receptor.DomicilioFical.Colonia = rowOper("Receptor_DomFisc_Colonia").ToString
                         result.Receptor.DomicilioFical.Localidad = rowOper("Receptor_DomFisc_Localidad").ToString
                         result.Receptor.DomicilioFical.Municipio = rowOper("Receptor_DomFisc_Municipio").ToString
                         result.Receptor.DomicilioFical.Estado = rowOper("Receptor_DomFisc_Estado").ToString
                         result.Receptor.DomicilioFical.Pais = rowOper("Receptor_DomFisc_Pais").ToString
                         result.Receptor.DomicilioFical.CodigoPostal = rowOper("Receptor_DomFisc_CodigoPostal").ToString
-                        result.Receptor.Email = rowOper("Receptor_Email")
+                        result.Receptor.Email = rowOper("Receptor_Email").ToString
 
                         ' Null amounts load as 0 and a null IsGenerated loads as False, so a
                         ' stored null cannot be told apart from a real zero after loading.
