@@ -6,7 +6,7 @@ Namespace Entities.Guardata
             Public Const IdProject As String = "IdProject"
             Public Const RFC As String = "RFC"
             Public Const RazonSocial As String = "RazonSocial"
-            Public Const Directory As String = "Diretory"
+            Public Const Directory As String = "Directory"
 
         End Class
 
