@@ -5,7 +5,7 @@ Namespace Entity
 ''' </summary>
 Public Class CLS_ComplementosPagosInfo
     Private _Id As Integer = 0
-    Private _Version As String = "Version"
+    Private _Version As String = String.Empty
     ''' <summary>
     ''' Each instance gets its own empty list, so callers can Add at once. The setter replaces the
     ''' reference and accepts Nothing.
