@@ -115,7 +115,7 @@ Public Class CLS_PagosExtranjerosInfo
         End Property
 
         Public Class Fields
-            Public Const Rfc = "ffc"
+            Public Const Rfc = "rfc"
             Public Const Curp = "curp"
             Public Const NomDenRazSocB = "NomDenRazSocB"
             ''' <summary>
