@@ -167,7 +167,7 @@ Public Class ComprobanteConceptoImpuestos
         Try
             ' False overwrites any existing file instead of appending. WriteLine adds a line break
             ' after the XML.
-            sw = New System.IO.StreamWriter(fileName, false, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(fileName, false, encoding)
             sw.WriteLine(xml)
             sw.Close
         Finally
