@@ -190,7 +190,7 @@ Public Class ComprobanteConceptoImpuestosRetencion
         Dim xml As String = Serialize(encoding)
         Try
             ' False replaces the file's contents rather than appending to them.
-            sw = New System.IO.StreamWriter(fileName, false, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(fileName, false, encoding)
             sw.WriteLine(xml)
             sw.Close
         Finally
