@@ -214,7 +214,7 @@ Public Class ComprobanteConceptoImpuestosTraslado
         Dim streamWriter As System.IO.StreamWriter = Nothing
         Try
             Dim xmlString As String = Me.Serialize(encoding)
-            streamWriter = New System.IO.StreamWriter(fileName, False, Text.Encoding.UTF8)
+            streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
             streamWriter.WriteLine(xmlString)
             streamWriter.Close()
         Finally
