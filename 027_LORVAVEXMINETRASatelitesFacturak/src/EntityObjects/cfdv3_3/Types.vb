@@ -77,7 +77,7 @@ Namespace EntityObjects.cfdv3_3
                 ' The writer leaves the stream positioned at its end. Without rewinding, ReadToEnd
                 ' would return an empty string.
                 ms.Seek(0, System.IO.SeekOrigin.Begin)
-                sr = New System.IO.StreamReader(ms)
+                sr = New System.IO.StreamReader(ms, encoding)
                 xml = sr.ReadToEnd()
                 Return xml
             Finally
@@ -166,7 +166,7 @@ Namespace EntityObjects.cfdv3_3
                 Dim xml As String = Me.Serialize(encoding)
                 ' False means an existing file is overwritten, not appended to. WriteLine adds a
                 ' line break after the XML.
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xml)
                 sw.Close()
             Finally
@@ -330,7 +330,7 @@ Namespace EntityObjects.cfdv3_3
                 ' The write leaves the position at the end of the stream. Rewinding is needed,
                 ' otherwise an empty string is read.
                 ms.Seek(0, System.IO.SeekOrigin.Begin)
-                sr = New System.IO.StreamReader(ms)
+                sr = New System.IO.StreamReader(ms, encoding)
                 xml = sr.ReadToEnd()
                 Return xml
             Finally
@@ -410,7 +410,7 @@ Namespace EntityObjects.cfdv3_3
             Dim sw As System.IO.StreamWriter = Nothing
             Try
                 Dim xml As String = Me.Serialize(encoding)
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xml)
                 sw.Close()
             Finally
