@@ -107,8 +107,10 @@ Public Class ImpuestosyTipos
                     ' Rows are saved in a single Update after all four are added.
                     _BookDS.Update()
                 End If
+                Return True
             End If
         End If
+        Return False
     End Function
 
     ''' <summary>
