@@ -505,7 +505,7 @@ Public Module MOD_Funciones
                         Throw New Exception("No se pudo crear el libro.")
                     End If
 
-                    Return CreateBook(BookName, Description, IsForModule, TemplateEbook, False, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return CreateBook(BookName, Description, IsForModule, TemplateEbook, Interno, ConnectionString)
                 End With
 
             Else
@@ -889,8 +889,9 @@ Public Module MOD_Funciones
                                             drDataRow(dcDataColumn.ColumnName) = 0.0
                                         ElseIf dcDataColumn.DataType Is Type.GetType("System.Boolean") Then
                                             drDataRow(dcDataColumn.ColumnName) = False
-                                        Else
-                                            dcDataColumn.DataType = Type.GetType("System.String")
+                                        ElseIf dcDataColumn.DataType.IsValueType Then
+                                            drDataRow(dcDataColumn.ColumnName) = Activator.CreateInstance(dcDataColumn.DataType)
+                                        ElseIf dcDataColumn.DataType Is GetType(Object) Then
                                             drDataRow(dcDataColumn.ColumnName) = " "
                                         End If
 
@@ -1024,10 +1025,10 @@ Public Module MOD_Funciones
                         gSinfConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                         GetSinfConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                     End If
+                Else
+                    gSinfConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+                    GetSinfConnectionString = gSinfConnectionString
                 End If
-
-                gSinfConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
-                GetSinfConnectionString = gSinfConnectionString
             End If
 
             If String.IsNullOrEmpty(gGuardataConnectionString) Then
@@ -1175,9 +1176,7 @@ Public Module MOD_Funciones
                                                      ColumnName, _
                                                      NewLength)
             Else
-                strQuery &= vbNewLine & "BEGIN " & _
-                                         vbNewLine & "IF EXISTS (SELECT 1 FROM SYSCOLUMNS WHERE ID = OBJECT_ID('dbo.CCTES99') AND (NAME LIKE 'IdEstadoRegistrado' ) AND XTYPE = 167)" & _
-                                         vbNewLine & "ALTER TABLE dbo.CCTES99 DROP COLUMN IdEstadoRegistrado "
+                strQuery &= vbNewLine & "BEGIN "
 
                 strQuery &= String.Format(vbNewLine & "ALTER TABLE dbo.{0} ALTER COLUMN {1} VARCHAR (MAX)" & vbNewLine & "END", _
                                                      TableName, _
