@@ -86,7 +86,6 @@ Public Module MOD_Interfase
                     ' is added.
                     If nArray Is Nothing Or nArray.Length = 0 Then
                         newRow = dtMENSAJES.NewRow()
-                        newRow("MsgId") = 0
                         newRow("Mensaje") = Mensaje
                         newRow("Filename") = FileInfo.FileName
                         newRow("FileDate") = FileInfo.Fecha
@@ -173,12 +172,11 @@ Public Module MOD_Interfase
                 Case 0
                     'Se crea un registro nuevo por cada archivo detectado
                     newRow = dtMENSAJES.NewRow()
-                    newRow("MsgId") = 0
                     newRow("Mensaje") = Mensaje
                     ' This text is the lookup key for steps 1 to 999; the filters below must build
                     ' exactly the same string, including the space after "#Control:", or updates
                     ' find no row.
-                    newRow("Filename") = String.Format("Serie:{0} #Control: {1}", GenericSQLOperationInfo.Serie.Serie, GenericSQLOperationInfo.NumeroControl)
+                    newRow("Filename") = String.Format("Serie:{0} #Control: {1}", GenericSQLOperationInfo.Serie.Serie, Trim(GenericSQLOperationInfo.NumeroControl))
                     newRow("FileDate") = GenericSQLOperationInfo.FechaFactura
                     newRow("IdFile") = GenericSQLOperationInfo.RfcEmisor
                     newRow("Status1") = Status 'Se asume el estatus dependiendo del valor de Status
