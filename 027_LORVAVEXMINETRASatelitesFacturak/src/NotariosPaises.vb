@@ -140,6 +140,7 @@ Public Class NotariosPaises
                     ' The added rows are persisted only by this single Update, which runs after
                     ' every entry has been added.
                     m_Helper.Update()
+                    Return True
                 End If
             End If
         Catch ex As Exception
