@@ -100,8 +100,10 @@ Public Class TipoInmuebleEnajenante
                 Next
                 ' Update runs once, after all five rows have been added.
                 objBDS.Update()
+                Return True
             End If
         End If
+        Return False
     End Function
 
     ''' <summary>
