@@ -128,6 +128,7 @@ Public Class cceLocalidades
                 ' Rows are only added in memory inside the loop; this single Update stores them
                 ' all.
                 bkt.Update()
+                Return True
             End If
         End If
     End Function
