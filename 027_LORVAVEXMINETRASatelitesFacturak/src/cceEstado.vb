@@ -103,7 +103,7 @@ Public Class cceEstado
     End Function
 
     ''' <summary>
-    ''' The result is never assigned, so every call returns False.
+    ''' Returns True only when an empty table was seeded and saved; otherwise False.
     ''' </summary>
     Public Function FillHelpBook() As Boolean
         Dim HelpBook As New CLS_BookDataset(Me.m_BookName)
@@ -126,6 +126,7 @@ Public Class cceEstado
                     Next
                     ' Saved once after the loop, so a failing record leaves nothing stored.
                     HelpBook.Update()
+                    FillHelpBook = True
                 End If
             End If
         End If
