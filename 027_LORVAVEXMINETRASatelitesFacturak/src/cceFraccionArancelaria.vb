@@ -165,6 +165,7 @@ Public Class cceFraccionArancelaria
                     Next
                     ' Saved once after the loop, so a failing record leaves nothing stored.
                     HelpBook.Update()
+                    Return True
                 End If
             End If
         End If
@@ -198,7 +199,7 @@ Public Class cceFraccionArancelaria
                         tboh.Code = Catalogos.PrefijoCodigo() & BookInfo.Id.ToString()
                         tboh.Header1 = "Fraccion Arancelaria"
                         tboh.Header2 = "Campo2"
-                        tboh.Header3 = "Fecha_Inicio_Vigencia"
+                        tboh.Header3 = "Descripcion de la fraccion"
                         tboh.TableName = BookInfo.HeaderTableName
                         helpid = BH.Save(tboh)
                     End If
