@@ -101,6 +101,7 @@ Public Class cceUnidadMedida
                     Next
                     ' A single Update after the loop writes all seeded rows together.
                     clsB.Update()
+                    Return True
                 End If
             End If
         End If
