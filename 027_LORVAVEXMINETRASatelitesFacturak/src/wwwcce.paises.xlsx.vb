@@ -153,6 +153,7 @@ Public Class cceCodigosPostales
                     ' Rows are only buffered until here, so a bad record throws before anything is
                     ' written. All rows are then saved in one Update call.
                     BookDataSet.Update()
+                    Return True
                 End If
             End If
         End If
