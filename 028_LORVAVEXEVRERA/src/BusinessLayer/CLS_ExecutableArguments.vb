@@ -33,7 +33,7 @@ Namespace BusinessLayer
 
             If Not CommandLine Is Nothing AndAlso CommandLine.Count > 0 Then
                 For Each line In CommandLine
-                    If line.Trim()(0) = "?" Then
+                    If line.Trim().StartsWith("?", StringComparison.Ordinal) Then
                         Dim args As String() = line.Substring(1).Split("&"c)
                         If Not args Is Nothing AndAlso args.Count > 0 Then
                             For Each arg In args
