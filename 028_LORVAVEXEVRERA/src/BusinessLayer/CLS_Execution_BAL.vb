@@ -22,6 +22,7 @@ Namespace BusinessLayer
         ''' </summary>
         Public Function IsTimeToExecuteDailyTask(ScheduledTask As CLS_ScheduledTask_Info, Optional SaveDefaultExecution As Boolean = True) As CLS_Execution_Info
             Dim execution As CLS_Execution_Info = LoadFile(ScheduledTask.Key)
+            If execution Is Nothing Then Return New CLS_Execution_Info With {.ScheduledTaskKey = ScheduledTask.Key, .IsTimeToExecute = False}
             Dim nowDate As DateTime = DateTime.Now
             Dim increment As Integer = 0
 
@@ -66,6 +67,7 @@ Namespace BusinessLayer
         ''' </summary>
         Public Function IsTimeToExecuteMonitoringTask(ScheduledTask As CLS_ScheduledTask_Info, Optional SaveDefaultExecution As Boolean = True) As CLS_Execution_Info
             Dim execution As CLS_Execution_Info = LoadFile(ScheduledTask.Key)
+            If execution Is Nothing Then Return New CLS_Execution_Info With {.ScheduledTaskKey = ScheduledTask.Key, .IsTimeToExecute = False}
             Dim nowDate As DateTime = DateTime.Now
 
             If execution.LastExecution = Date.MinValue Then
