@@ -35,6 +35,7 @@ Namespace BusinessLayer
                 reqFTP.Method = WebRequestMethods.Ftp.GetDateTimestamp
                 reqFTP.UsePassive = False
                 Dim response As FtpWebResponse = CType(reqFTP.GetResponse(), FtpWebResponse)
+                response.Close()
                 Return True
             Catch ex As Exception
                 Return False
@@ -145,15 +146,15 @@ Namespace BusinessLayer
                 ' VB array bounds are inclusive, so this holds 2049 bytes, while reads use 2048.
                 Dim buffArray(buffLength) As Byte
                 Dim content As Integer
-                Dim fs As FileStream = fileInfo.OpenRead()
-                Dim strm As Stream = reqFTP.GetRequestStream()
-                content = fs.Read(buffArray, 0, buffLength)
-                Do While content <> 0
-                    strm.Write(buffArray, 0, content)
-                    content = fs.Read(buffArray, 0, buffLength)
-                Loop
-                fs.Close()
-                strm.Close()
+                Using fs As FileStream = fileInfo.OpenRead()
+                    Using strm As Stream = reqFTP.GetRequestStream()
+                        content = fs.Read(buffArray, 0, buffLength)
+                        Do While content <> 0
+                            strm.Write(buffArray, 0, content)
+                            content = fs.Read(buffArray, 0, buffLength)
+                        Loop
+                    End Using
+                End Using
                 TargetFileName = FileName & ext
             Catch ex As Exception
                 Dim msg As String = "CLS_FTP.UploadFileUsingFTP: " & ex.Message
@@ -182,15 +183,15 @@ Namespace BusinessLayer
                 Dim buffLength As Integer = 2048
                 Dim buffArray(buffLength) As Byte
                 Dim content As Integer
-                Dim fs As FileStream = fileInfo.OpenRead()
-                Dim strm As Stream = reqFTP.GetRequestStream()
-                content = fs.Read(buffArray, 0, buffLength)
-                Do While content <> 0
-                    strm.Write(buffArray, 0, content)
-                    content = fs.Read(buffArray, 0, buffLength)
-                Loop
-                fs.Close()
-                strm.Close()
+                Using fs As FileStream = fileInfo.OpenRead()
+                    Using strm As Stream = reqFTP.GetRequestStream()
+                        content = fs.Read(buffArray, 0, buffLength)
+                        Do While content <> 0
+                            strm.Write(buffArray, 0, content)
+                            content = fs.Read(buffArray, 0, buffLength)
+                        Loop
+                    End Using
+                End Using
                 TargetFileName = fileInfo.Name
             Catch ex As Exception
                 Dim msg As String = "CLS_FTP.UploadFileUsingFTP: " & ex.Message
@@ -216,15 +217,15 @@ Namespace BusinessLayer
                 Dim buffLength As Integer = 2048
                 Dim buffArray(buffLength) As Byte
                 Dim content As Integer
-                Dim fs As FileStream = fileInfo.OpenRead()
-                Dim strm As Stream = reqFTP.GetRequestStream()
-                content = fs.Read(buffArray, 0, buffLength)
-                Do While content <> 0
-                    strm.Write(buffArray, 0, content)
-                    content = fs.Read(buffArray, 0, buffLength)
-                Loop
-                fs.Close()
-                strm.Close()
+                Using fs As FileStream = fileInfo.OpenRead()
+                    Using strm As Stream = reqFTP.GetRequestStream()
+                        content = fs.Read(buffArray, 0, buffLength)
+                        Do While content <> 0
+                            strm.Write(buffArray, 0, content)
+                            content = fs.Read(buffArray, 0, buffLength)
+                        Loop
+                    End Using
+                End Using
             Catch ex As Exception
                 Dim msg As String = "CLS_FTP.ReplaceUploadFileUsingFTP: " & ex.Message
                 Console.WriteLine(msg)
@@ -243,20 +244,23 @@ Namespace BusinessLayer
                 reqFTP.Method = WebRequestMethods.Ftp.DownloadFile
                 reqFTP.KeepAlive = False
                 reqFTP.UseBinary = True
-                Dim response As FtpWebResponse = CType(reqFTP.GetResponse(), FtpWebResponse)
-                Dim responseStream As Stream = response.GetResponseStream()
-                Dim fileStream As New FileStream(CompleteLocalPath, FileMode.Create)
-                Dim buffer(2047) As Byte
-                Dim read As Integer
-                Do
-                    read = responseStream.Read(buffer, 0, buffer.Length)
-                    fileStream.Write(buffer, 0, read)
-                Loop Until read = 0
-                responseStream.Close()
-                fileStream.Flush()
-                fileStream.Close()
-                responseStream.Close()
-                response.Close()
+                Using response As FtpWebResponse = CType(reqFTP.GetResponse(), FtpWebResponse)
+                    Using responseStream As Stream = response.GetResponseStream()
+                        Using fileStream As New FileStream(CompleteLocalPath, FileMode.Create)
+                            Dim buffer(2047) As Byte
+                            Dim read As Integer
+                            Do
+                                read = responseStream.Read(buffer, 0, buffer.Length)
+                                fileStream.Write(buffer, 0, read)
+                            Loop Until read = 0
+                            responseStream.Close()
+                            fileStream.Flush()
+                            fileStream.Close()
+                            responseStream.Close()
+                            response.Close()
+                        End Using
+                    End Using
+                End Using
                 reqFTP = Nothing
             Catch ex As Exception
                 Dim msg As String = "CLS_FTP.DownLoadFile: " & ex.Message
