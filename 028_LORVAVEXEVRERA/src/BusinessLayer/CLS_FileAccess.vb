@@ -22,8 +22,11 @@ Namespace BusinessLayer
                     Try
                         If Not FileFullName Is Nothing AndAlso FileFullName.Trim() <> "" AndAlso Not Data Is Nothing AndAlso Data.Length > 0 Then
                             MyFileStream = New FileStream(FileFullName, FileMode.Create, FileAccess.Write)
-                            MyFileStream.Write(Data, 0, Data.Length)
-                            MyFileStream.Close()
+                            Try
+                                MyFileStream.Write(Data, 0, Data.Length)
+                            Finally
+                                MyFileStream.Close()
+                            End Try
                             Return True
                         Else
                             Throw New Exception("WriteFile: No recibí los parámetros para grabar el archivo.")
@@ -56,7 +59,13 @@ Namespace BusinessLayer
             Dim fileData() As Byte = New Byte(streamLength - 1) {}
 
             ' Read the file into a byte array
-            stream.Read(fileData, 0, streamLength)
+            If stream.CanSeek Then stream.Position = 0
+            Dim offset As Integer = 0
+            While offset < streamLength
+                Dim bytesRead As Integer = stream.Read(fileData, offset, streamLength - offset)
+                If bytesRead = 0 Then Exit While
+                offset += bytesRead
+            End While
             stream.Close()
 
             Return fileData
