@@ -95,7 +95,7 @@ Namespace EntityObjects.TcpSocket
 		''' </summary>
 		Public Property Data As String
 
-		Private m_RequestDate As Date = Date.SpecifyKind(Now, DateTimeKind.Utc)
+		Private m_RequestDate As Date = Date.UtcNow
 		''' <summary>
 		''' Fecha de solicitud
 		''' </summary>
@@ -159,7 +159,7 @@ Namespace EntityObjects.TcpSocket
 		''' </summary>
 		Public Property Data As String
 
-		Private m_ResponseDate As Date = Date.SpecifyKind(Now, DateTimeKind.Utc)
+		Private m_ResponseDate As Date = Date.UtcNow
 		''' <summary>
 		''' Fecha de Respuesta
 		''' </summary>
