@@ -70,16 +70,16 @@ Public Class xChangePassword
         Try
 
             If FormIsValid() Then
-                m_NewPassword = NewPass1TextEdit.Text.Trim()
-                ' The trimmed text is kept only after every check passes; otherwise NewPassword
+                ' The trimmed text is kept only after the save succeeds; otherwise NewPassword
                 ' stays Nothing. Trim can only strip tabs or line breaks here, since FormIsValid
                 ' rejects any space.
-                DialogResult = Windows.Forms.DialogResult.OK
 
                 ' The login is checked again with the typed current password before saving. The
                 ' email of the session user is sent along with UserLogin.
                 If LORVAVEX.EVRERA.Classes.CLS_USUARIO.ExistUsuario_(UserLogin, ActualPassTextEdit.Text) Then
-                    LORVAVEX.EVRERA.Classes.CLS_USUARIO.ResetUserPassword(LORVAVEX.EVRERA.GLOBAL.gUsuario.Correo, UserLogin, m_NewPassword)
+                    LORVAVEX.EVRERA.Classes.CLS_USUARIO.ResetUserPassword(LORVAVEX.EVRERA.GLOBAL.gUsuario.Correo, UserLogin, NewPass1TextEdit.Text.Trim())
+                    m_NewPassword = NewPass1TextEdit.Text.Trim()
+                    DialogResult = Windows.Forms.DialogResult.OK
                     MessageBox.Show("Contraseña actualizada correctamente.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
                     MessageBox.Show("No es posible actualizar en este momento. Intente más tarde.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
