@@ -46,13 +46,16 @@ Public Class CLS_AdditionalComponentsBAL
                         Dim lxmlfilePath = lBal.DownloadXml(lMaestra.XML)
                         ' No AutoImport list is passed, so both books for the record's origin are
                         ' imported.
-                        FillAdditionalBooks(lMaestra.Origen, lxmlfilePath)
                         Try
-                            ' A failed delete is ignored, so one locked temporary file does not
-                            ' stop the rest of the batch.
-                            IO.File.Delete(lxmlfilePath)
-                        Catch ex As Exception
+                            FillAdditionalBooks(lMaestra.Origen, lxmlfilePath)
+                        Finally
+                            Try
+                                ' A failed delete is ignored, so one locked temporary file does not
+                                ' stop the rest of the batch.
+                                IO.File.Delete(lxmlfilePath)
+                            Catch ex As Exception
 
+                            End Try
                         End Try
                     End If
                 Next
@@ -1401,10 +1404,10 @@ Public Class CLS_AdditionalComponentsBAL
 
                         For Each lConcepto As cfdv3_2.ComprobanteConcepto In InvoiceData.Conceptos
                             ' The code is escaped before it is looked up and stored.
-                            lConcepto.noIdentificacion = sqlEscape(lConcepto.noIdentificacion)
+                            Dim lEscapedCode As String = sqlEscape(lConcepto.noIdentificacion)
                             ' Concepts without NoIdentificacion all share the code Sin clasificar,
                             ' so at most one such product is created.
-                            Dim lCode As String = If(String.IsNullOrEmpty(lConcepto.noIdentificacion), "Sin clasificar", lConcepto.noIdentificacion)
+                            Dim lCode As String = If(String.IsNullOrEmpty(lEscapedCode), "Sin clasificar", lEscapedCode)
                             If Not lCodes.Contains(lCode) Then lCodes.Add(lCode)
                         Next
 
@@ -1422,7 +1425,7 @@ Public Class CLS_AdditionalComponentsBAL
                             If lListOfSupplierProductCodes.Exists(Function(x) x.Code.ToUpper = lCode.ToUpper) Then
 
                             Else
-                                Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lConcepto.noIdentificacion + "'")
+                                Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lCode + "'")
 
                                 If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
 
@@ -1458,8 +1461,8 @@ Public Class CLS_AdditionalComponentsBAL
                             Dim lCodes As New List(Of String)
 
                             For Each lConcepto As cfdv3_3.ComprobanteConcepto In InvoiceData.Conceptos
-                                lConcepto.NoIdentificacion = sqlEscape(lConcepto.NoIdentificacion)
-                                Dim lCode As String = If(String.IsNullOrEmpty(lConcepto.NoIdentificacion), "Sin clasificar", lConcepto.NoIdentificacion)
+                                Dim lEscapedCode As String = sqlEscape(lConcepto.NoIdentificacion)
+                                Dim lCode As String = If(String.IsNullOrEmpty(lEscapedCode), "Sin clasificar", lEscapedCode)
                                 If Not lCodes.Contains(lCode) Then lCodes.Add(lCode)
                             Next
 
@@ -1473,7 +1476,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 If lListOfSupplierProductCodes.Exists(Function(x) x.Code.ToUpper = lCode.ToUpper) Then
 
                                 Else
-                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lConcepto.NoIdentificacion + "'")
+                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lCode + "'")
 
                                     If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
 
@@ -1540,7 +1543,7 @@ Public Class CLS_AdditionalComponentsBAL
                             If lProducts IsNot Nothing AndAlso lProducts.Count > 0 Then
 
                             Else
-                                Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lConcepto.noIdentificacion + "'")
+                                Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + stCode + "'")
 
                                 If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
                                     ' A code already added from an earlier concept of the same
@@ -1587,7 +1590,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 If lProducts IsNot Nothing AndAlso lProducts.Count > 0 Then
 
                                 Else
-                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lConcepto.NoIdentificacion + "'")
+                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + stCode + "'")
 
                                     If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
                                         Continue For
@@ -1644,15 +1647,17 @@ Public Class CLS_AdditionalComponentsBAL
             Dim lNewBookDataset As CLS_BookDataset = GetProductFromXML(XmlPath)
             If BookDataSet IsNot Nothing AndAlso BookDataSet.HeaderTable IsNot Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                 If lNewBookDataset IsNot Nothing AndAlso lNewBookDataset.HeaderTable IsNot Nothing AndAlso lNewBookDataset.HeaderTable.Rows.Count > 0 Then
-                    Dim lDataRow As DataRow = BookDataSet.HeaderTable.NewRow
-                    For Each lDataColumn As DataColumn In lNewBookDataset.HeaderTable.Columns
-                        lDataRow(lDataColumn.ColumnName) = lNewBookDataset.HeaderTable.Rows(0)(lDataColumn.ColumnName)
-                    Next
-                    Dim lDuplicatedRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + lDataRow("Clave") + "'")
+                    For Each lNewRow As DataRow In lNewBookDataset.HeaderTable.Rows
+                        Dim lDataRow As DataRow = BookDataSet.HeaderTable.NewRow
+                        For Each lDataColumn As DataColumn In lNewBookDataset.HeaderTable.Columns
+                            lDataRow(lDataColumn.ColumnName) = lNewRow(lDataColumn.ColumnName)
+                        Next
+                        Dim lDuplicatedRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + lDataRow("Clave") + "'")
 
-                    If lDuplicatedRows Is Nothing OrElse lDuplicatedRows.Count < 1 Then
-                        BookDataSet.HeaderTable.Rows.Add(lDataRow)
-                    End If
+                        If lDuplicatedRows Is Nothing OrElse lDuplicatedRows.Count < 1 Then
+                            BookDataSet.HeaderTable.Rows.Add(lDataRow)
+                        End If
+                    Next
                 End If
             Else
                 BookDataSet = lNewBookDataset
@@ -1831,7 +1836,7 @@ Public Class CLS_AdditionalComponentsBAL
                             Else
                                 ' Every concept in one file shares the same Emisor, so checking
                                 ' Clave alone within this dataset matches checking Clave plus RFC.
-                                Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + sqlEscape(lConcepto.noIdentificacion) + "' ")
+                                Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lConcepto.noIdentificacion + "' ")
 
                                 If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
                                     Continue For
@@ -1840,7 +1845,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 productDr = productDs.HeaderTable.NewRow
 
                                 ' In the 3.2 branch every stored text passes through sqlEscape.
-                                productDr("Clave") = sqlEscape(stCode)
+                                productDr("Clave") = stCode
                                 productDr("Medida") = sqlEscape(lConcepto.unidad)
                                 productDr("Descripcion") = sqlEscape(lConcepto.descripcion)
                                 productDr("ValorUnitario") = lConcepto.valorUnitario
@@ -2056,15 +2061,17 @@ Public Class CLS_AdditionalComponentsBAL
             Dim lNewBookDataset As CLS_BookDataset = GetProductSupplierFromXML(XmlPath)
             If BookDataSet IsNot Nothing AndAlso BookDataSet.HeaderTable IsNot Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                 If lNewBookDataset IsNot Nothing AndAlso lNewBookDataset.HeaderTable IsNot Nothing AndAlso lNewBookDataset.HeaderTable.Rows.Count > 0 Then
-                    Dim lDataRow As DataRow = BookDataSet.HeaderTable.NewRow
-                    For Each lDataColumn As DataColumn In lNewBookDataset.HeaderTable.Columns
-                        lDataRow(lDataColumn.ColumnName) = lNewBookDataset.HeaderTable.Rows(0)(lDataColumn.ColumnName)
-                    Next
-                    Dim lDuplicatedRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + lDataRow("Clave") + "'")
+                    For Each lNewRow As DataRow In lNewBookDataset.HeaderTable.Rows
+                        Dim lDataRow As DataRow = BookDataSet.HeaderTable.NewRow
+                        For Each lDataColumn As DataColumn In lNewBookDataset.HeaderTable.Columns
+                            lDataRow(lDataColumn.ColumnName) = lNewRow(lDataColumn.ColumnName)
+                        Next
+                        Dim lDuplicatedRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + lDataRow("Clave") + "'")
 
-                    If lDuplicatedRows Is Nothing OrElse lDuplicatedRows.Count < 1 Then
-                        BookDataSet.HeaderTable.Rows.Add(lDataRow)
-                    End If
+                        If lDuplicatedRows Is Nothing OrElse lDuplicatedRows.Count < 1 Then
+                            BookDataSet.HeaderTable.Rows.Add(lDataRow)
+                        End If
+                    Next
                 End If
             Else
                 BookDataSet = lNewBookDataset
@@ -2282,7 +2289,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 If lProducts IsNot Nothing AndAlso lProducts.Count > 0 Then
 
                                 Else
-                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lCodeD + "' ")
+                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lCodeD + "' AND CodigoProducto = 'D' ")
 
                                     If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
                                         Continue For
@@ -2440,7 +2447,7 @@ Public Class CLS_AdditionalComponentsBAL
                                     If lProducts IsNot Nothing AndAlso lProducts.Count > 0 Then
 
                                     Else
-                                        Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lCodeD + "' ")
+                                        Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lCodeD + "' AND CodigoProducto = 'D' ")
 
                                         If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
                                             Continue For
@@ -2560,15 +2567,17 @@ Public Class CLS_AdditionalComponentsBAL
             Dim lNewBookDataset As CLS_BookDataset = GetProductTrabajadorFromXML(XmlPath)
             If BookDataSet IsNot Nothing AndAlso BookDataSet.HeaderTable IsNot Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                 If lNewBookDataset IsNot Nothing AndAlso lNewBookDataset.HeaderTable IsNot Nothing AndAlso lNewBookDataset.HeaderTable.Rows.Count > 0 Then
-                    Dim lDataRow As DataRow = BookDataSet.HeaderTable.NewRow
-                    For Each lDataColumn As DataColumn In lNewBookDataset.HeaderTable.Columns
-                        lDataRow(lDataColumn.ColumnName) = lNewBookDataset.HeaderTable.Rows(0)(lDataColumn.ColumnName)
-                    Next
-                    Dim lDuplicatedRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + lDataRow("Clave") + "'")
+                    For Each lNewRow As DataRow In lNewBookDataset.HeaderTable.Rows
+                        Dim lDataRow As DataRow = BookDataSet.HeaderTable.NewRow
+                        For Each lDataColumn As DataColumn In lNewBookDataset.HeaderTable.Columns
+                            lDataRow(lDataColumn.ColumnName) = lNewRow(lDataColumn.ColumnName)
+                        Next
+                        Dim lDuplicatedRows() As DataRow = BookDataSet.HeaderTable.Select("Clave = '" + lDataRow("Clave") + "'")
 
-                    If lDuplicatedRows Is Nothing OrElse lDuplicatedRows.Count < 1 Then
-                        BookDataSet.HeaderTable.Rows.Add(lDataRow)
-                    End If
+                        If lDuplicatedRows Is Nothing OrElse lDuplicatedRows.Count < 1 Then
+                            BookDataSet.HeaderTable.Rows.Add(lDataRow)
+                        End If
+                    Next
                 End If
             Else
                 BookDataSet = lNewBookDataset
