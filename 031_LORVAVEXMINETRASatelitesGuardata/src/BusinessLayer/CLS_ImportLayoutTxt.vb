@@ -279,9 +279,11 @@ Namespace BusinessLayer
                 End If
 
                 If gComprobanteInfo Is Nothing Then
-                    ' This check compares against the company info loaded once at the start of the
-                    ' run. It is not re-read after the connection string has been switched.
-                    If Me.CompanyInfo.Rfc = Row("RFCEmisor") OrElse Me.CompanyInfo.Rfc = Row("RFCReceptor") Then
+                    ' This check compares against the company info of the database currently
+                    ' selected, or the one loaded at the start of the run if none is found.
+                    Dim CompaniaActual As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString}.GetCompaniaInfo()
+                    If CompaniaActual Is Nothing Then CompaniaActual = Me.CompanyInfo
+                    If CompaniaActual.Rfc = Row("RFCEmisor") OrElse CompaniaActual.Rfc = Row("RFCReceptor") Then
                         gComprobanteInfo = New CLS_gComprobanteInfo
                         With gComprobanteInfo
                             .CondicionesDePago = ""
@@ -394,9 +396,9 @@ Namespace BusinessLayer
                 dR("Total") = .Total
                 dR("XML") = ""
                 dR("Folio") = .Folio
-                ' TipoComprobante is lowercased here before CreategMaestraObject reads it back
+                ' TipoComprobante is uppercased here before CreategMaestraObject reads it back
                 ' from the row.
-                dR("TipoComprobante") = .TipoComprobante.ToLower
+                dR("TipoComprobante") = .TipoComprobante.ToUpper
                 dR("ResultMessage") = ""
                 dR("FileName") = fileName
                 dR("IdBitacora") = ""
