@@ -271,11 +271,11 @@ Namespace BusinessLayer
                     ' The same case-sensitive match applies here. Every binding in BindingFields
                     ' is checked, including blank ones, and all missing names are reported
                     ' together in one message.
-                    If Not vTableColumns.Contains(Item.BindingFieldName.Trim()) Then
+                    If Not vTableColumns.Contains(If(Item.BindingFieldName, String.Empty).Trim()) Then
                         If Not String.IsNullOrWhiteSpace(vNotFoundColumns) Then
                             vNotFoundColumns &= ", "
                         End If
-                        vNotFoundColumns &= Item.BindingFieldName.Trim()
+                        vNotFoundColumns &= If(Item.BindingFieldName, String.Empty).Trim()
                     End If
                 Next
 
@@ -515,13 +515,14 @@ Namespace BusinessLayer
 
             If MinDate >= vMinDate Then
                 ' Casting to date and rebuilding it with dateadd/datediff drops the time of day,
-                ' so both bounds compare whole days and both are inclusive. The invariant
-                ' yyyy-MM-dd format keeps the literal independent of the machine culture.
-                vFilterMin = String.Format("dateadd(DD,datediff(DD,0,cast({0} as date)),0) >= '{1}'", FieldDate, MinDate.ToString("yyyy-MM-dd"))
+                ' so both bounds compare whole days and both are inclusive. The unseparated
+                ' yyyyMMdd format keeps the literal independent of the machine culture and the
+                ' SQL language setting.
+                vFilterMin = String.Format("dateadd(DD,datediff(DD,0,cast({0} as date)),0) >= '{1}'", FieldDate, MinDate.ToString("yyyyMMdd"))
             End If
 
             If Maxdate >= vMinDate Then
-                vFilterMax = String.Format("dateadd(DD,datediff(DD,0,cast({0} as date)),0) <= '{1}'", FieldDate, Maxdate.ToString("yyyy-MM-dd"))
+                vFilterMax = String.Format("dateadd(DD,datediff(DD,0,cast({0} as date)),0) <= '{1}'", FieldDate, Maxdate.ToString("yyyyMMdd"))
             End If
 
             Dim vFilter As String = vFilterMin
@@ -549,7 +550,7 @@ Namespace BusinessLayer
                 ' Obtener los datos
                 Dim vTable As DataTable = m_InterfazSqlDal.GetComprobantes(TableName, vColumns, Nothing)
 
-                If Not vTable Is Nothing AndAlso vTable.Rows.Count > 0 Then
+                If Not vTable Is Nothing AndAlso vTable.Rows.Count > 0 AndAlso Not IsDBNull(vTable.Rows(0)(0)) Then
                     Return CDate(vTable.Rows(0)(0))
                 End If
 
