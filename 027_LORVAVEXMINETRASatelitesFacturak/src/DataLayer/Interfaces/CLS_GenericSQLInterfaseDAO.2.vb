@@ -89,7 +89,7 @@ Namespace DataLayer.Interfaces
                                     Dim oStrBuilderHelperValues As New System.Text.StringBuilder
                                     ' IEPS matches the header number through ARCHIVO, while
                                     ' IEPS_CUERPO matches the same number through DIRECTORIO.
-                                    oStrBuilderHelperValues.AppendLine(String.Format("select DIRECTORIO from IEPS where ARCHIVO='{0}'", SqlEscape(numEncabezado)))
+                                    oStrBuilderHelperValues.AppendLine(String.Format("select * from IEPS where ARCHIVO='{0}'", SqlEscape(numEncabezado)))
 
                                     ' From here dtEncabezado holds the IEPS row, not the invoice
                                     ' header. Every Rows(0) read inside the With block below takes
@@ -121,10 +121,10 @@ Namespace DataLayer.Interfaces
                                                         Dim Mercancia As New CLS_Mercancia()
                                                         Mercancia.NoIdentificacion = drComplemento("CVE_PRODSERV").ToString.Trim()
                                                         Mercancia.FraccionArancelaria = drComplemento("FRAC_ARAN").ToString.Trim()
-                                                        Mercancia.CantidadAduana = IIf(drComplemento("CANT_ADU").ToString.Trim <> "", Convert.ToDecimal(drComplemento("CANT_ADU").ToString.Trim()), 0)
+                                                        Mercancia.CantidadAduana = If(drComplemento("CANT_ADU").ToString.Trim <> "", Convert.ToDecimal(drComplemento("CANT_ADU").ToString.Trim()), 0D)
                                                         Mercancia.UnidadAduana = drComplemento("UNI_ADU").ToString.Trim()
-                                                        Mercancia.ValorUnitarioAduana = IIf(drComplemento("VAL_UNI").ToString.Trim <> "", Convert.ToDecimal(drComplemento("VAL_UNI").ToString.Trim()), 0)
-                                                        Mercancia.ValorDolares = IIf(drComplemento("VALDLLS").ToString.Trim <> "", Convert.ToDecimal(drComplemento("VALDLLS").ToString.Trim()), 0)
+                                                        Mercancia.ValorUnitarioAduana = If(drComplemento("VAL_UNI").ToString.Trim <> "", Convert.ToDecimal(drComplemento("VAL_UNI").ToString.Trim()), 0D)
+                                                        Mercancia.ValorDolares = If(drComplemento("VALDLLS").ToString.Trim <> "", Convert.ToDecimal(drComplemento("VALDLLS").ToString.Trim()), 0D)
                                                         Mercancia.DescripcionesEspecificas = New List(Of CLS_DescripcionEspecifica)
                                                         Mercancia.DescripcionesEspecificas.Add(DetallesEspecificos)
 
@@ -252,7 +252,7 @@ Namespace DataLayer.Interfaces
             ' first three characters and anything after the tenth. For example, "1234567890AB"
             ' becomes "123AB", and substring(...,1,3) then yields "123".
             oStrBuilder.AppendLine(String.Format("select * into #cm from cm_def_cuentas cm where cm.NO_CUENTA = substring('{0}',1,3)", SqlEscape(CtaPartida.Remove(3, 7))))
-            oStrBuilder.AppendLine(String.Format("select d.NO_CUENTA from {0} d where d.NO_CUENTA = '{1}'", SqlQuoteIdentifier(BookCuentas & "cm_def_cuentas"), SqlEscape(CtaPartida)))
+            oStrBuilder.AppendLine(String.Format("select d.NO_CUENTA from {0} d where d.NO_CUENTA = '{1}'", SqlQuoteIdentifier(BookCuentas) & "..cm_def_cuentas", SqlEscape(CtaPartida)))
             oStrBuilder.AppendLine(String.Format(DATA_TRUE_CASE))
 
 
@@ -414,7 +414,6 @@ Namespace DataLayer.Interfaces
                 oStrBuilder.AppendLine(String.Format("select * from CFD_Encabezado where {0}='{1}'", INT_FLD_INTERNO, SqlEscape(NoControl)))
                 oStrBuilder.AppendLine(String.Format("and {0}='{1}'", INT_FLD_SERIE, SqlEscape(Serie)))
                 oStrBuilder.AppendLine(String.Format("and {0}='{1}'", INT_FLD_RFC, SqlEscape(RFC)))
-                oStrBuilder.AppendLine(String.Format("and {0}", SelectFields))
                 dtEncabezado = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(oStrBuilder.ToString, Me.ConnectionString)
 
                 If dtEncabezado IsNot Nothing Then
