@@ -511,10 +511,9 @@ Namespace DataLayer.Interfaces
                                                     End If
                                                 End If
 
-                                                ' Only the first retention is read, and its amount
-                                                ' is subtracted from the document total: a total of
-                                                ' 1160 with a retention of 100 stores TotalImporte
-                                                ' 1060.
+                                                ' Only the first retention is read. The stored
+                                                ' total is the document total, which is already net
+                                                ' of the retention.
                                                 If objectDocument.Impuestos IsNot Nothing AndAlso objectDocument.Impuestos.Retenciones IsNot Nothing AndAlso objectDocument.Impuestos.Retenciones.Count > 0 Then
                                                     Dim iret As cfdv2_2.ComprobanteImpuestosRetencion = objectDocument.Impuestos.Retenciones(0)
                                                     If iret IsNot Nothing Then
@@ -524,7 +523,7 @@ Namespace DataLayer.Interfaces
 
                                                 .Subtotal = CDec(Val(objectDocument.subTotal))
                                                 .DescuentoImporte = CDec(Val(objectDocument.descuento))
-                                                .TotalImporte = objectDocument.total - .IvaRetenido
+                                                .TotalImporte = objectDocument.total
                                                 ' The stored value is False; the True set above only
                                                 ' lasts while the fields in between are assigned.
                                                 .esEditable = False
