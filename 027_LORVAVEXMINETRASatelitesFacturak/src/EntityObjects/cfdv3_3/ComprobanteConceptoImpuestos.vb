@@ -82,7 +82,7 @@ Public Class ComprobanteConceptoImpuestos
             ms.Seek(0, System.IO.SeekOrigin.Begin)
             ' The reader detects and skips a byte-order mark written for the encoding, so it does
             ' not appear in the returned string.
-            sr = New System.IO.StreamReader(ms)
+            sr = New System.IO.StreamReader(ms, encoding)
             Return sr.ReadToEnd
         Finally
             If (Not (sr) Is Nothing) Then
