@@ -113,7 +113,7 @@ Public Class ComprobanteConceptoImpuestosRetencion
             Serializer.Serialize(xw, Me)
             ' Rewinds to the start so the reader returns everything just written.
             ms.Seek(0, System.IO.SeekOrigin.Begin)
-            sr = New System.IO.StreamReader(ms)
+            sr = New System.IO.StreamReader(ms, encoding)
             Return sr.ReadToEnd
         Finally
             If (Not (sr) Is Nothing) Then
