@@ -114,7 +114,7 @@ Public Class ComprobanteConceptoImpuestosTraslado
             Serializer.Serialize(xmlWriter, Me)
             memoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-            streamReader = New System.IO.StreamReader(memoryStream)
+            streamReader = New System.IO.StreamReader(memoryStream, encoding)
             Return streamReader.ReadToEnd()
         Finally
             If (Not (streamReader) Is Nothing) Then
