@@ -43,7 +43,7 @@ Public Class ComprobanteConceptoInformacionAduanera
             Serializer.Serialize(xmlWriter, Me)
             memoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-            streamReader = New System.IO.StreamReader(memoryStream)
+            streamReader = New System.IO.StreamReader(memoryStream, encoding)
             Return streamReader.ReadToEnd()
         Finally
             If (Not (streamReader) Is Nothing) Then
@@ -143,7 +143,7 @@ Public Class ComprobanteConceptoInformacionAduanera
         Dim streamWriter As System.IO.StreamWriter = Nothing
         Try
             Dim xmlString As String = Me.Serialize(encoding)
-            streamWriter = New System.IO.StreamWriter(fileName, False, Text.Encoding.UTF8)
+            streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
             streamWriter.WriteLine(xmlString)
             streamWriter.Close()
         Finally
