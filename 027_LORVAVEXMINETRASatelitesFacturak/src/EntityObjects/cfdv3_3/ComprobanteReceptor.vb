@@ -116,7 +116,7 @@ Namespace EntityObjects.cfdv3_3
                 ' return an empty string.
                 memoryStream.Seek(0, SeekOrigin.Begin)
 
-                xmlTextReader = New StreamReader(memoryStream)
+                xmlTextReader = New StreamReader(memoryStream, encoding)
 
                 Return xmlTextReader.ReadToEnd()
             Finally
@@ -209,11 +209,9 @@ Namespace EntityObjects.cfdv3_3
             Dim streamWriter As StreamWriter = Nothing
             Try
                 Dim xmlString As String = Serialize(encoding)
-                ' The file is always written as UTF-8, whatever encoding was passed. That argument
-                ' only shapes the intermediate serialization and the encoding named in the
-                ' declaration. False overwrites an existing file, and WriteLine adds a line break
-                ' after the document.
-                streamWriter = New StreamWriter(fileName, False, Encoding.UTF8)
+                ' The file is written in the encoding named in the declaration. False overwrites an
+                ' existing file, and WriteLine adds a line break after the document.
+                streamWriter = New StreamWriter(fileName, False, encoding)
                 streamWriter.WriteLine(xmlString)
                 ' Close flushes the text, so the Dispose in Finally has nothing more to do.
                 streamWriter.Close()
