@@ -133,6 +133,7 @@ Namespace DataLayer
                 End With
                 Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(operationInfo.BookId, listaFieldValues, Nothing, operationInfo.Id, Me.ConnectionString)
             Catch ex As Exception
+                Throw
 
             End Try
 
