@@ -128,8 +128,8 @@ Partial Public Class CLS_ComprobanteDAO
             Dim HeaderTableName As String = ds.GetHeaderTableName(ComprobanteInfo.ComprobanteBookId)
             Dim bookTable As String = HeaderTableName
             If Not String.IsNullOrWhiteSpace(bookTable) Then
-                Dim xml As String = SqlHelper.ExecuteScalar($"select SrvFacturak_genxml_Cancelado from {bookTable} where id = {ComprobanteInfo.Id}", ConnectionString)
-                Return xml
+                Dim xml As Object = SqlHelper.ExecuteScalar($"select SrvFacturak_genxml_Cancelado from {bookTable} where id = {ComprobanteInfo.Id}", ConnectionString)
+                Return If(IsDBNull(xml), Nothing, CStr(xml))
             Else
                 Return Nothing
             End If
@@ -160,8 +160,8 @@ Partial Public Class CLS_ComprobanteDAO
             End If
 
             Dim uuidSql As String = UUID.Replace("'", "''")
-            Dim xml As String = SqlHelper.ExecuteScalar($"select SrvFacturak_genxml_Cancelado from {bookTable} where uuid = '{uuidSql}'", ConnectionString)
-            Return xml
+            Dim xml As Object = SqlHelper.ExecuteScalar($"select SrvFacturak_genxml_Cancelado from {bookTable} where uuid = '{uuidSql}'", ConnectionString)
+            Return If(IsDBNull(xml), Nothing, CStr(xml))
         Catch ex As Exception
             Throw New Exception($"Error al Generar El Xml Acuse de Cancelado.  {ex.Message}")
         End Try
@@ -179,7 +179,7 @@ Partial Public Class CLS_ComprobanteDAO
             ' The branch is chosen by whether xstr in the header view is non-null, not by the
             ' cancellation column. A header row with invoice XML but no cancellation receipt
             ' therefore returns Nothing, and the detail view is never read.
-            Dim xml As String = SqlHelper.ExecuteScalar(String.Empty &
+            Dim xml As Object = SqlHelper.ExecuteScalar(String.Empty &
                 $"if (select  xstr from {Views.Header_Comprobantes} where uuid = '{uuidSql}' ) is not null begin {vbCrLf}" &
                  $"select SrvFacturak_genxml_Cancelado from {Views.Header_Comprobantes} where uuid = '{uuidSql}' {vbCrLf}" &
                  $"end{vbCrLf}" &
@@ -187,7 +187,7 @@ Partial Public Class CLS_ComprobanteDAO
                  $"begin{vbCrLf}" &
                  $"select  SrvFacturak_genxml_Cancelado  from {Views.Detail_Comprobantes} where uuid = '{uuidSql}' {vbCrLf}" &
                  $"end{vbCrLf}", ConnectionString)
-            Return xml
+            Return If(IsDBNull(xml), Nothing, CStr(xml))
         Catch ex As Exception
             Throw New Exception($"Error al Generar El Xml Acuse de Cancelado.  {ex.Message}")
         End Try
