@@ -150,9 +150,9 @@ Namespace DataLayer.Interfaces
                                                     .Receptor.Rfc = XCfdv32.Receptor.rfc
                                                     .Receptor.RazonSocial = XCfdv32.Receptor.nombre
                                                     .Receptor.DomicilioFical.Calle = XCfdv32.Receptor.Domicilio.calle
-                                                    ' Val keeps only the leading number, so "06600"
-                                                    ' becomes 6600 and a non-numeric code becomes 0.
-                                                    .Receptor.DomicilioFical.CodigoPostal = Val(XCfdv32.Receptor.Domicilio.codigoPostal)
+                                                    ' The postal code is stored as given, so "06600"
+                                                    ' stays "06600".
+                                                    .Receptor.DomicilioFical.CodigoPostal = XCfdv32.Receptor.Domicilio.codigoPostal
                                                     .Receptor.DomicilioFical.Colonia = XCfdv32.Receptor.Domicilio.colonia
                                                     .Receptor.DomicilioFical.Estado = XCfdv32.Receptor.Domicilio.estado
                                                     .Receptor.DomicilioFical.Localidad = XCfdv32.Receptor.Domicilio.localidad
