@@ -24,10 +24,9 @@ Public Class CLS_InterfazDradaLinDAO
                 Dim InterfazConfigDt As DataTable
                 Dim StoreProcToExecute As String
 
-                ' The book name is resolved on Me.ConnectionString and the configuration table is
-                ' read on SystemConnectionString. The procedure itself runs on
-                ' Me.ConnectionString.
-                ConfigBookName = (New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}).GetHeaderTableName(BookName)
+                ' The book name is resolved and the configuration table is read on
+                ' SystemConnectionString. The procedure itself runs on Me.ConnectionString.
+                ConfigBookName = (New CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}).GetHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(ConfigBookName) Then
                     ' TOP 1 without ORDER BY, so with several configuration rows the row used is
                     ' not fixed.
@@ -75,7 +74,7 @@ Public Class CLS_InterfazDradaLinDAO
 
         Try
             Dim tableName As String
-            Dim ConfigBookAdapter As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
+            Dim ConfigBookAdapter As New CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
             tableName = ConfigBookAdapter.GetHeaderTableName(BookName)
 
             If Not String.IsNullOrEmpty(tableName) Then
@@ -85,7 +84,7 @@ Public Class CLS_InterfazDradaLinDAO
                 sql_OS.AppendLine(String.Format("SELECT  MAX({0}_ID) AS MAX_ID FROM {0}", tableName))
                 sql_OS.AppendLine("GO")
                 sql_OS.AppendLine("INSERT INTO TRX_BITACORA (BTC_CATALOGO_ID,BTC_CREATEBY,BTC_CREATEON,BTC_DESCRIPCION,BTC_TIPO,BTC_REFTYPE,BTC_DOCUMENT_ID) VALUES ")
-                sql_OS.AppendLine("((SELECT ID FROM CONFIGBOOK WHERE BOOKNAME='" & tableName & "'),'USR',GETDATE(),'',-1,'TRXN',(SELECT MAX(CMP_ID) AS MAX_ID FROM  " & tableName & "))")
+                sql_OS.AppendLine("((SELECT ID FROM CONFIGBOOK WHERE BOOKNAME='" & tableName & "'),'USR',GETDATE(),'',-1,'TRXN',(SELECT MAX(" & tableName & "_ID) AS MAX_ID FROM  " & tableName & "))")
 
                 Result = CInt(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(sql_OS.ToString, PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
             Else
