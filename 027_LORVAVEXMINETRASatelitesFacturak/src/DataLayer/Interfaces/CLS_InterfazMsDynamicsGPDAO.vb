@@ -174,8 +174,8 @@ Public Class CLS_InterfazMsDynamicsGPDAO
                 sql_OS.AppendLine("INSERT INTO TRX_BITACORA (BTC_CATALOGO_ID,BTC_CREATEBY,BTC_CREATEON,BTC_DESCRIPCION,BTC_TIPO,BTC_REFTYPE,BTC_DOCUMENT_ID) VALUES ")
                 ' The log row looks up its catalog id by BOOKNAME equal to the table name and
                 ' stores BTC_TIPO -1 and BTC_REFTYPE 'TRXN'. BTC_DOCUMENT_ID is taken from
-                ' MAX(CMP_ID) of the same table.
-                sql_OS.AppendLine("((SELECT ID FROM CONFIGBOOK WHERE BOOKNAME='" & tableName & "'),'USR',GETDATE(),'',-1,'TRXN',(SELECT MAX(CMP_ID) AS MAX_ID FROM  " & tableName & "))")
+                ' MAX(<table>_ID) of the same table.
+                sql_OS.AppendLine("((SELECT ID FROM CONFIGBOOK WHERE BOOKNAME='" & tableName & "'),'USR',GETDATE(),'',-1,'TRXN',(SELECT MAX(" & tableName & "_ID) AS MAX_ID FROM  " & tableName & "))")
 
                 Result = CInt(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(sql_OS.ToString, PROCNASA.GLOBAL.CONFIG.SystemConnectionString))
             Else
