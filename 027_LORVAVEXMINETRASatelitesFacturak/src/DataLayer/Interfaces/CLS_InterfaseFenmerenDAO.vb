@@ -42,9 +42,8 @@ Public Partial Class CLS_InterfaseFenmerenDAO
 
             If String.IsNullOrEmpty(gSystemConfig.InputDirectory) Then Throw New Exception("El servicio [MinetraImportaFacturas] requiere la configuración del directorio de impostación.")
 
-            ' This is declared outside the loop. A failure before the series folder is assigned
-            ' passes the folder of the last file that got that far, or an empty string if none
-            ' has.
+            ' This is declared outside the loop and cleared for each file. A failure before the
+            ' series folder is assigned passes an empty string.
             Dim NuevaRutaCarpeta As String = String.Empty
 
             Dim files() As String
@@ -59,6 +58,7 @@ Public Partial Class CLS_InterfaseFenmerenDAO
                     For Each ArchTxt As String In files
                         Dim fTxt As String
                         Dim fInfo As New IO.FileInfo(ArchTxt)
+                        NuevaRutaCarpeta = String.Empty
 
                         ' The readers are declared per file and start as Nothing, so the catch can
                         ' close exactly the ones that were opened.
@@ -364,7 +364,7 @@ Public Partial Class CLS_InterfaseFenmerenDAO
                                                             ' 44–55. Only offsets 0, 1, 5, 8 and 9 of each block
                                                             ' are read. Fields 30 and 31 are not used.
                                                             Dim i As Integer = 32
-                                                            While det.Count() >= i + (1)
+                                                            While det.Count() >= i + (10)
                                                                 Dim mercancia = New CLS_Mercancia
                                                                 mercancia.NoIdentificacion = det(i).Trim
                                                                 mercancia.FraccionArancelaria = det(i + 1).Trim
