@@ -83,7 +83,7 @@ Public Class cceIncoterm
     End Function
 
     ''' <summary>
-    ''' The result is never assigned, so every call returns False.
+    ''' Returns True only when an empty table was seeded and saved; otherwise False.
     ''' </summary>
     Public Function FillHelpBook() As Boolean
         Dim HelpBook As New CLS_BookDataset(Me.m_BookName)
@@ -104,6 +104,7 @@ Public Class cceIncoterm
                     Next
                     ' Saved once after the loop, so a failing record leaves nothing stored.
                     HelpBook.Update()
+                    Return True
                 End If
             End If
         End If
