@@ -132,6 +132,7 @@ Public Class cceColonias
                         DevExpress.XtraSplashScreen.SplashScreenManager.Default.SetWaitFormDescription("Procesando " & Counter.ToString & " de " & Scripts.Count.ToString)
                     Next
                     Command.CommitTransaction()
+                    Return True
                 End If
             End If
         End If
