@@ -828,8 +828,9 @@ Public Module MOD_Funciones
                                         oRow(col.ColumnName) = 0.0
                                     ElseIf col.DataType Is Type.GetType("System.Boolean") Then
                                         oRow(col.ColumnName) = False
-                                    Else
-                                        col.DataType = Type.GetType("System.String")
+                                    ElseIf col.DataType.IsValueType Then
+                                        oRow(col.ColumnName) = Activator.CreateInstance(col.DataType)
+                                    ElseIf col.DataType Is GetType(Object) Then
                                         oRow(col.ColumnName) = "."
                                     End If
                                 End If
