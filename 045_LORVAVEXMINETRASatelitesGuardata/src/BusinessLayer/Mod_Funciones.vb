@@ -682,8 +682,9 @@ Namespace BusinessLayer
                                             drDatos(dcDatos.ColumnName) = 0.0
                                         ElseIf dcDatos.DataType Is Type.GetType("System.Boolean") Then
                                             drDatos(dcDatos.ColumnName) = False
-                                        Else
-                                            dcDatos.DataType = Type.GetType("System.String")
+                                        ElseIf dcDatos.DataType.IsValueType Then
+                                            drDatos(dcDatos.ColumnName) = Activator.CreateInstance(dcDatos.DataType)
+                                        ElseIf dcDatos.DataType Is GetType(Object) Then
                                             drDatos(dcDatos.ColumnName) = "."
                                         End If
                                     End If
