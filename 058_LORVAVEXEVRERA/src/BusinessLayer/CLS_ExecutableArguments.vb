@@ -45,7 +45,7 @@ Public Class CLS_ExecutableArguments
         If CommandLine.Count <= 0 Then Return ArgumentReceived
 
         For Each Argument As String In CommandLine
-            If Argument.Trim()(0) = "/" Then
+            If Argument.Trim().StartsWith("/", StringComparison.Ordinal) Then
                 Dim Arguments As String() = Argument.Substring(1).Split("&")
                 If Arguments Is Nothing OrElse Arguments.Count <= 0 Then Continue For
                 For Each Item As String In Arguments
