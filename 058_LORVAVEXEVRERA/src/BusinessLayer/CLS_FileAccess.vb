@@ -29,8 +29,11 @@ Public Class CLS_FileAccess
                     If FileFullName IsNot Nothing AndAlso FileFullName.Trim <> String.Empty AndAlso Data IsNot Nothing AndAlso Data.Length > 0 Then
                         ' FileMode.Create truncates an existing file at this path.
                         Dim stream As New FileStream(FileFullName, FileMode.Create, FileAccess.Write)
-                        stream.Write(Data, 0, Data.Length)
-                        stream.Close()
+                        Try
+                            stream.Write(Data, 0, Data.Length)
+                        Finally
+                            stream.Close()
+                        End Try
                         Return True
                     Else : Throw New Exception("Argumentos no válidos.")
                     End If
@@ -59,7 +62,13 @@ Public Class CLS_FileAccess
         Dim length As Integer = Convert.ToInt32(stream.Length)
         ' The VB bound is the last index, so a Length of 10 gives indices 0 to 9.
         Dim StreamContent(length - 1) As Byte
-        stream.Read(StreamContent, 0, length)
+        If stream.CanSeek Then stream.Position = 0
+        Dim offset As Integer = 0
+        While offset < length
+            Dim bytesRead As Integer = stream.Read(StreamContent, offset, length - offset)
+            If bytesRead = 0 Then Exit While
+            offset += bytesRead
+        End While
         ' The caller's stream is closed here and cannot be used afterwards.
         stream.Close()
         Return StreamContent
