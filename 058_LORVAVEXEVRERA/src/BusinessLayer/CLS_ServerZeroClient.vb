@@ -329,7 +329,7 @@ Public Class CLS_ServerZeroClient
         Public Property ResquestType As eRequestType
         Public Property Description As String
         Public Property Data As String
-        Private _RequestDate As DateTime = DateTime.SpecifyKind(Now, DateTimeKind.Utc)
+        Private _RequestDate As DateTime = DateTime.UtcNow
         Public Property RequestDate As DateTime
             Get
                 ' SpecifyKind only changes the Kind flag and never the ticks. The stored clock
@@ -348,7 +348,7 @@ Public Class CLS_ServerZeroClient
         Public Property OK As Boolean
         Public Property Description As String
         Public Property Data As String
-        Private _ResponseDate As DateTime = DateTime.SpecifyKind(Now, DateTimeKind.Utc)
+        Private _ResponseDate As DateTime = DateTime.UtcNow
         Public Property ResponseDate As DateTime
             Get
                 Return DateTime.SpecifyKind(_ResponseDate, DateTimeKind.Utc)
