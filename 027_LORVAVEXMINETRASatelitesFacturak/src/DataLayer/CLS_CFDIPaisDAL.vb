@@ -36,8 +36,8 @@ Namespace DataLayer
                 query.AppendLine(String.Format("INSERT INTO {0} (IdPais, Descripcion, Formato, ValidadorReg, ValidadorID) SELECT IdPais, Descripcion, Formato, ValidadorReg, ValidadorID FROM {0}new", tableName))
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
                 query.AppendLine("EXEC dbo.LogIt")
-                query.AppendLine(String.Format("Reseed {0}", tableName))
-                query.AppendLine(String.Format("Reseed {0}New", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}New", tableName))
             End If
 
             DataAccess.SqlHelper.ExecuteNonQuery(query.ToString(), Me.ConnectionString)
