@@ -29,15 +29,15 @@ Namespace DataLayer
 
             If (Not TablaRegimenFiscal Is Nothing) AndAlso (TablaRegimenFiscal.Rows.Count > 0) Then
                 For Each row As DataRow In TablaRegimenFiscal.Rows
-                    query.AppendLine(String.Format("INSERT INTO {0}new (Id, ClaveSAT, Descripcion, Persona) VALUES (@{0}{1}@)", row(0), tableName))
-                    query.AppendLine(String.Format("INSERT INTO {0} (Id, ClaveSAT, Descripcion, Persona) SELECT Id, ClaveSAT, Descripcion, Persona FROM {0}new", tableName))
+                    query.AppendLine(String.Format("INSERT INTO {0}new (Id, ClaveSAT, Descripcion, Persona) VALUES (@{0}{1}@)", tableName, row(0)))
                     query.AppendLine(String.Format("EXEC dbo.sp_CFDI_Sincronizar_RegimenFiscal '{0}', '{1}', @{1}, '{2}', '{3}', '{4}'", [GLOBAL].gUsuario.Iniciales, Convert.ToString(row(0)).Replace("'", "''"), Convert.ToString(row(1)).Replace("'", "''"), Convert.ToString(row(2)).Replace("'", "''"), Convert.ToString(row(3)).Replace("'", "''")))
                 Next
 
+                query.AppendLine(String.Format("INSERT INTO {0} (Id, ClaveSAT, Descripcion, Persona) SELECT Id, ClaveSAT, Descripcion, Persona FROM {0}new", tableName))
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
                 query.AppendLine("EXEC dbo.LogIt")
-                query.AppendLine(String.Format("Reseed {0}", tableName))
-                query.AppendLine(String.Format("Reseed {0}New", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}New", tableName))
             End If
 
             DataAccess.SqlHelper.ExecuteNonQuery(query.ToString(), Me.ConnectionString)
