@@ -29,15 +29,15 @@ Namespace DataLayer
 
             If (Not TablaTipoComprobante Is Nothing) AndAlso (TablaTipoComprobante.Rows.Count > 0) Then
                 For Each row As DataRow In TablaTipoComprobante.Rows
-                    query.AppendLine(String.Format("INSERT INTO {0}new (Id, Descripcion) VALUES (@{0}{1}@)", row(0), tableName))
-                    query.AppendLine(String.Format("INSERT INTO {0} (Id, Descripcion) SELECT Id, Descripcion FROM {0}new", tableName))
+                    query.AppendLine(String.Format("INSERT INTO {0}new (Id, Descripcion) VALUES (@{0}{1}@)", tableName, row(0)))
                     query.AppendLine(String.Format("EXEC dbo.sp_cfdi_sincronizar_tipocomprobante '{0}', '{1}', @{1}, '{2}'", [GLOBAL].gUsuario.Iniciales, row(0), row(1).ToString().Replace("'", "''")))
                 Next
 
+                query.AppendLine(String.Format("INSERT INTO {0} (Id, Descripcion) SELECT Id, Descripcion FROM {0}new", tableName))
                 query.AppendLine(String.Format("DELETE FROM {0}new", tableName))
                 query.AppendLine("EXEC dbo.LogIt")
-                query.AppendLine(String.Format("Reseed {0}", tableName))
-                query.AppendLine(String.Format("Reseed {0}New", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}", tableName))
+                query.AppendLine(String.Format("EXEC Reseed {0}New", tableName))
             End If
 
             DataAccess.SqlHelper.ExecuteNonQuery(query.ToString(), Me.ConnectionString)
