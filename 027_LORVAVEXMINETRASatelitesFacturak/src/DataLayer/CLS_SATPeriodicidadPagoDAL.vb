@@ -43,7 +43,7 @@ Public Class CLS_SATPeriodicidadPagoDAL
 
     Public Function GetCatalogo() As DataTable
 
-        Dim SqlQuery As String = "SELECT * FROM [{0}].[dbo].[{1}]"
+        Dim SqlQuery As String = "SELECT * FROM [dbo].[{1}]"
         GetCatalogo = SqlHelper.ExecuteDatatable(String.Format(SqlQuery, Me.TableName, "vw_Get_PeriodicidadPagos"), ConnectionString)
     End Function
 End Class
