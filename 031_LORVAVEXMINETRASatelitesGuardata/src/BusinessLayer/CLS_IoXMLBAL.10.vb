@@ -160,7 +160,7 @@ Namespace BusinessLayer
                                     bacth = New CLS_BackgroundResponseInfo
                                     bacth.StepCustom = "MESSAGESPLASH"
                                     bacth.MssgGral = "Espere un momento"
-                                    bacth.MssgDet = String.Format("Verificando XML {0} de {1}", iCount + 1, DicFiles.Count)
+                                    bacth.MssgDet = String.Format("Verificando XML {0} de {1}", iXml + iCount + 1, DicFiles.Count)
                                     xCallback.FireEvent(bacth)
 
                                     If (iXml + iCount) = DicFiles.Count Then
@@ -252,6 +252,7 @@ Namespace BusinessLayer
                                 For Each drLstUuid As DataRow In dtLstUuid.Rows
                                     Dim sMessageResult As String = String.Empty
                                     Dim binfo As New CLS_BitacoraMultiempresa_Info.detailsInfo
+                                    drUUID = Nothing
                                     Try
 
                                         binfo.Archivo = drLstUuid("File")
@@ -261,6 +262,7 @@ Namespace BusinessLayer
                                         binfo.UUID = drLstUuid("UUID")
 
                                         Dim Cancelado As Boolean
+                                        UUID_IsCancelled = drLstUuid("Cancelado").ToString
 
                                         If IsNumeric(UUID_IsCancelled) Then
                                             Cancelado = Convert.ToBoolean(Convert.ToInt64(UUID_IsCancelled))
@@ -675,6 +677,18 @@ Namespace BusinessLayer
                                     Catch ex As Exception
 
                                         sMessageResult = LORVAVEX.EVRERA.Funciones.sqlEscape(LORVAVEX.EVRERA.Funciones.StringLimit(ex.Message, 100, "..."))
+                                        If drUUID Is Nothing Then
+                                            drUUID = SourceTable.NewRow
+                                            drUUID("FileName") = Path.GetFileName(drLstUuid("File").ToString)
+                                            drUUID("FullFileName") = drLstUuid("File")
+                                            drUUID("UUID") = drLstUuid("UUID")
+                                            drUUID("IsValid") = 2
+                                            drUUID("RFCEmpresa") = eComp.Rfc
+                                            Callback.FireEvent(New CLS_BackgroundResponseInfo With {
+                                                .StepCustom = "NEWROW",
+                                                .Obj = drUUID
+                                            })
+                                        End If
                                         drUUID("ResultMessage") = sMessageResult
 
                                     Finally
@@ -747,7 +761,7 @@ Namespace BusinessLayer
                                 Try
                                     ErrorMessages = If(ListXMLFile.Count > 0, BulkImport.InsertBooksG(), String.Empty)
                                 Catch ex As Exception
-
+                                    ErrorMessages = ex.Message
                                 End Try
 
                                 If String.IsNullOrEmpty(ErrorMessages) Then
