@@ -265,6 +265,11 @@ Partial Public Class CLS_IoXMLBAL
                             End If
                         End If
                     End If
+                    Try
+                        File.Delete(files)
+                    Catch ep As Exception
+
+                    End Try
 
                 End If
 
