@@ -48,7 +48,7 @@ Namespace BusinessLayer
                 ' "3.3" fills nothing, and the log entry in Finally falls back to its default
                 ' texts. If the stripped XML failed to load, there is no Comprobante table, and
                 ' the resulting exception is logged like any other failure.
-                If DataSetComprobante.Tables("Comprobante").Rows(0)("Version").ToString = "2.2" Then
+                If DataSetComprobante.Tables.Contains("Retenciones") OrElse DataSetComprobante.Tables("Comprobante").Rows(0)("Version").ToString = "2.2" Then
                     With Info
                         ' BeginEdit pairs with the EndEdit in Finally, which runs on every path.
                         .BeginEdit()
@@ -122,7 +122,7 @@ Namespace BusinessLayer
                 End If
 
 
-                If DataSetComprobante.Tables("Comprobante").Rows(0)("Version").ToString = "3.2" Then
+                If DataSetComprobante.Tables.Contains("Comprobante") AndAlso DataSetComprobante.Tables("Comprobante").Rows(0)("Version").ToString = "3.2" Then
                     With Info
                         .BeginEdit()
                         Info("FullFileName") = FilePath
@@ -226,7 +226,7 @@ Namespace BusinessLayer
                     End With
                 End If
 
-                If DataSetComprobante.Tables("Comprobante").Rows(0)("Version").ToString = "3.3" Then
+                If DataSetComprobante.Tables.Contains("Comprobante") AndAlso DataSetComprobante.Tables("Comprobante").Rows(0)("Version").ToString = "3.3" Then
                     With Info
                         .BeginEdit()
                         Info("FullFileName") = FilePath
@@ -418,7 +418,7 @@ Namespace BusinessLayer
             Dim ccea As System.ComponentModel.CollectionChangeEventArgs = e
             Dim tables As DataTableCollection = sender
             Dim table As DataTable = ccea.Element
-            cont = cont + cont
+            cont = cont + 1
 
             If tables.Contains(table.TableName) Then
                 ' Inspect or fix table.
