@@ -358,14 +358,14 @@ Namespace BusinessLayer
             End Try
         End Function
         ''' <summary>
-        ''' The XML is saved to a file in the current directory, named from Rnd(), because the
+        ''' The XML is saved to a file in the current directory, named from a new Guid, because the
         ''' overload used below reads from a path. The file is deleted whether that overload returns
         ''' or throws.
         ''' </summary>
         Public Shared Function CreategComprobanteObject(ByVal Id As Integer, ByVal xml As String) As CLS_gComprobanteInfo
             Dim xmldoc As New XmlDocument()
             xmldoc.LoadXml(xml)
-            Dim strpathfile As String = Path.Combine(System.IO.Directory.GetCurrentDirectory, $"{Rnd()}.xml")
+            Dim strpathfile As String = Path.Combine(System.IO.Directory.GetCurrentDirectory, $"{Guid.NewGuid()}.xml")
             xmldoc.Save(strpathfile)
             Try
                 Return CreategComprobanteObject(strpathfile, Id)
@@ -440,7 +440,7 @@ Namespace BusinessLayer
                             ' "cfdi:" prefix. Nodes using another prefix for the same namespace do
                             ' not match.
                             If InStr(_node.Name.ToString.ToUpper, "cfdi:Complemento".ToUpper) > 0 AndAlso _node.HasChildNodes Then
-                                For Each item As XmlNode In _node.ChildNodes
+                                For Each item As XmlNode In _node.ChildNodes.Cast(Of XmlNode)().ToList()
                                     ' The substring test also matches "pago10:Pagos" and
                                     ' "pagos10:Pagos", and either prefix counts as a payment.
                                     If InStr(item.Name.ToString.ToUpper, "pago10:Pago".ToUpper) > 0 Or InStr(item.Name.ToString.ToUpper, "pagos10:Pago".ToUpper) > 0 Then
