@@ -367,13 +367,13 @@ Namespace BusinessLayer
                                                 Throw New Exception(dr("ResultMessage").ToString())
                                             End If
 
-                                            Dim trasladosList As List(Of CLS_gTrasladosInfo) = If(VERSION = "3.2", gMaestraDalObj.GetImpuestosTrasladados32G(cfdi3_2xml), gMaestraDalObj.GetImpuestosTrasladados33G(cfdi3_3xml))
-                                            Dim retencionesList As List(Of CLS_gRetencionesInfo) = If(VERSION = "3.2", gMaestraDalObj.GetImpuestosRetenidos32G(cfdi3_2xml), gMaestraDalObj.GetImpuestosRetenidos33G(cfdi3_3xml))
+                                            Dim trasladosList As List(Of CLS_gTrasladosInfo) = If(VERSION = "3.3", gMaestraDalObj.GetImpuestosTrasladados33G(cfdi3_3xml), gMaestraDalObj.GetImpuestosTrasladados32G(cfdi3_2xml))
+                                            Dim retencionesList As List(Of CLS_gRetencionesInfo) = If(VERSION = "3.3", gMaestraDalObj.GetImpuestosRetenidos33G(cfdi3_3xml), gMaestraDalObj.GetImpuestosRetenidos32G(cfdi3_2xml))
                                             ' Payments are only read for 3.3 documents. The 3.2
                                             ' branch passes Nothing.
                                             Dim pagosList As List(Of Facturak.EntityObjects.Complementos.CLS_Pago) = If(VERSION = "3.3", gMaestraDalObj.GetPagosG(noFile), Nothing)
 
-                                            If VERSION = "3.2" Then
+                                            If VERSION <> "3.3" Then
                                                 Dim msgError2 As String = gm.BuildDataBooksG(gMaestraInfoObj, gComprobanteInfoObj, trasladosList, retencionesList, pagosList, complementos, "", Nothing, Nothing)
                                                 If (Not String.IsNullOrEmpty(msgError2)) Then
                                                     Throw New Exception(msgError2)
@@ -758,7 +758,7 @@ Namespace BusinessLayer
                                             ' was captured.
                                             ListXMLImport.Add(CStr(dr("FileName")))
                                         Else
-                                            If msgError.Contains("Este comprobante no fue emitido por, ni para esta empresa") Then
+                                            If msgError.Contains("Este Comprobante no fue emitido por, ni para esta empresa") Then
 
                                                 If String.IsNullOrEmpty(XLMErrorImport) Then
                                                     XLMErrorImport += String.Format("'{0}'", dr("FileName"))
@@ -848,6 +848,8 @@ Namespace BusinessLayer
                                             ValidarDocumento(dr1)
                                         Next
                                     End If
+                                Else
+                                    Throw New Exception(errorInsertBulk)
                                 End If
 
                                 ' Example: 10 files with 2 lacking a UUID end the loop once 8 rows
