@@ -287,8 +287,8 @@ Partial Public Class CLS_IoXMLBAL
         Dim xmlDocument As New XmlDocument()
         xmlDocument.LoadXml(xml)
 
-        ' Rnd() returns a Single in [0, 1), so the name looks like obj_0.7055475.xml.
-        Dim FileName As String = Path.Combine(Directory.GetCurrentDirectory, String.Format("Cache/obj_{0}.xml", Rnd()))
+        ' A new Guid names the file, so concurrent calls and processes do not share it.
+        Dim FileName As String = Path.Combine(Directory.GetCurrentDirectory, String.Format("Cache/obj_{0}.xml", Guid.NewGuid()))
         xmlDocument.Save(FileName)
 
         Try
