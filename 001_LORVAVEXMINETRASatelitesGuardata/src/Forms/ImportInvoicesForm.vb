@@ -594,7 +594,9 @@ Public Class ImportInvoicesForm
             If ComprobanteInfo Is Nothing Then
                 ' Only records whose issuer or receiver RFC equals the company's RFC are created.
                 ' Others are rejected and their file is moved aside.
-                If CompanyInfo.Rfc = Row("RFCEmisor") OrElse CompanyInfo.Rfc = Row("RFCReceptor") Then
+                Dim CompaniaActual As CLS_CompaniaInfo = New CLS_CompaniaBAL With {.ConnectionString = CONFIG.SystemConnectionString}.GetCompaniaInfo()
+                If CompaniaActual Is Nothing Then CompaniaActual = CompanyInfo
+                If CompaniaActual.Rfc = Row("RFCEmisor") OrElse CompaniaActual.Rfc = Row("RFCReceptor") Then
                     ComprobanteInfo = New CLS_gComprobanteInfo
                     With ComprobanteInfo
                         .CondicionesDePago = ""
@@ -714,7 +716,7 @@ Public Class ImportInvoicesForm
             dRow("Total") = .Total
             dRow("XML") = ""
             dRow("Folio") = .Folio
-            dRow("TipoComprobante") = .TipoComprobante.ToLower
+            dRow("TipoComprobante") = .TipoComprobante.ToUpper
             dRow("ResultMessage") = ""
             dRow("FileName") = sFileName
             dRow("IdBitacora") = ""
