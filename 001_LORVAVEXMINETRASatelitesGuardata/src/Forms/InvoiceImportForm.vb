@@ -677,9 +677,11 @@ Public Class InvoiceImportForm
             ' Only a new voucher is saved. When a voucher already exists for the same UUID it is
             ' reported and its file moved to the error folder.
             If GComprobanteInfo Is Nothing Then
-                ' CompanyInfo was read once at load, under the connection in effect then. It does
-                ' not change when ImportComprobante switches to another company's database.
-                If CompanyInfo.Rfc = Row("RFCEmisor") OrElse CompanyInfo.Rfc = Row("RFCReceptor") Then
+                ' The company is read under the connection in effect, so it follows
+                ' ImportComprobante's switch to another company's database.
+                Dim CompaniaActual As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = PROCNASA.[GLOBAL].CONFIG.SystemConnectionString}.GetCompaniaInfo()
+                If CompaniaActual Is Nothing Then CompaniaActual = CompanyInfo
+                If CompaniaActual.Rfc = Row("RFCEmisor") OrElse CompaniaActual.Rfc = Row("RFCReceptor") Then
                     GComprobanteInfo = New CLS_gComprobanteInfo
 
                     With GComprobanteInfo
@@ -830,7 +832,7 @@ Public Class InvoiceImportForm
             dr("Total") = .Total
             dr("XML") = ""
             dr("Folio") = .Folio
-            dr("TipoComprobante") = .TipoComprobante.ToLower
+            dr("TipoComprobante") = .TipoComprobante.ToUpper
             dr("ResultMessage") = ""
             dr("FileName") = nombre
             dr("IdBitacora") = ""
