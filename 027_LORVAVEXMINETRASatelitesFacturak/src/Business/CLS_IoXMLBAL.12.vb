@@ -287,6 +287,10 @@ Namespace Business
                                 End If
                             End If
                         End If
+                        Try
+                            System.IO.File.Delete(nikzipfile)
+                        Catch
+                        End Try
                     End If
                     If Not AgrupacionesInfo Is Nothing Then
                         ' The Id is used as a Boolean here, so an Id of 0 is treated the same as
