@@ -2143,12 +2143,12 @@ Namespace BusinessLayer
                                     ' All concepts in one file share the same issuer, so checking
                                     ' Clave alone is enough to keep one file from adding the same
                                     ' supplier product twice.
-                                    Dim foundRows() As DataRow = oNewProductSupplierTable.HeaderTable.Select("Clave = '" & LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.noIdentificacion) & "' ")
+                                    Dim foundRows() As DataRow = oNewProductSupplierTable.HeaderTable.Select("Clave = '" & Concepto.noIdentificacion & "' ")
 
                                     If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
                                         Dim oNewproductSupplierRow As DataRow = oNewProductSupplierTable.HeaderTable.NewRow()
 
-                                        oNewproductSupplierRow("Clave") = LORVAVEX.EVRERA.Funciones.sqlEscape(idProducto)
+                                        oNewproductSupplierRow("Clave") = idProducto
                                         oNewproductSupplierRow("Medida") = LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.unidad)
                                         oNewproductSupplierRow("Descripcion") = LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.descripcion)
                                         oNewproductSupplierRow("ValorUnitario") = Concepto.valorUnitario
@@ -2595,7 +2595,7 @@ Namespace BusinessLayer
                                         Dim Catalogo As List(Of CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.CLS_ProductTrabajadorBAL With {.ConnectionString = Me.ConnectionString}.FindBy(New CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo With {.Code = Clave, .BarCode = "D"})
 
                                         If Catalogo Is Nothing OrElse Catalogo.Count <= 0 Then
-                                            Dim foundRows() As DataRow = oNewProductTrabajadorTable.HeaderTable.Select("Clave = '" & Clave & "' ")
+                                            Dim foundRows() As DataRow = oNewProductTrabajadorTable.HeaderTable.Select("Clave = '" & Clave & "' AND CodigoProducto = 'D' ")
 
                                             If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
                                                 Dim NewRow As DataRow = oNewProductTrabajadorTable.HeaderTable.NewRow()
@@ -2746,7 +2746,7 @@ Namespace BusinessLayer
                                         If Catalogo Is Nothing OrElse Catalogo.Count <= 0 Then
 
 
-                                            Dim foundRows() As DataRow = oNewProductTrabajadorTable.HeaderTable.Select("Clave = '" & Clave & "' ")
+                                            Dim foundRows() As DataRow = oNewProductTrabajadorTable.HeaderTable.Select("Clave = '" & Clave & "' AND CodigoProducto = 'D' ")
 
                                             If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
 
