@@ -138,7 +138,7 @@ Partial Public Class CLS_XMLDalmeLinDelCarmenDAO
         Throw New Exception(String.Format("Tabla no mapeada-> {0}", "XMLDALMELIN"))
       Else
         Dim elQuery As New StringBuilder
-        ' CODE is NUMBER(1,0), a single digit from -9 to 9.
+        ' The highest CODE in the mapped table, or 0 when the table is empty.
         elQuery.AppendLine(String.Format("SELECT ISNULL(MAX(CODE), 0) FROM {0} ", filterTable))
 
         Dim laFila As Integer = SqlHelper.ExecuteScalar(elQuery.ToString, CONFIG.SystemConnectionString)
