@@ -56,7 +56,7 @@ Partial Public Class CLS_TordeLixDAO
 
                         ' GetFiles with a three-letter extension pattern also returns longer
                         ' extensions that start with TXT. This exact, case-insensitive check drops
-                        ' them.
+                        ' them, and only header files, whose names contain "_1", are read here.
                         If String.Compare(FileInfoEnc.Extension, ".TXT", True) = 0 AndAlso FileInfoEnc.Name.Contains("_1") Then
 
                             FilePath = FileInfoEnc.FullName
