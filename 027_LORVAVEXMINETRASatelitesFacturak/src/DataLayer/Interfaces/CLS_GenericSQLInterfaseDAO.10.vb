@@ -293,7 +293,6 @@ Namespace DataLayer.Interfaces
                     SQLStatement.AppendLine("END TRY")
                     SQLStatement.AppendLine("BEGIN CATCH")
 
-
                     SQLStatement.AppendLine("  if @@trancount > 0 rollback" & vbNewLine & "  select -1" & vbNewLine & "  return")
                     SQLStatement.AppendLine("END CATCH" & vbNewLine & "  if @@trancount > 0 commit" & vbNewLine & "  select 1")
 
