@@ -46,8 +46,9 @@ Namespace BusinessLayer
 
                 ' The three version checks are separate Ifs. A version other than "2.2", "3.2" or
                 ' "3.3" fills nothing, and the log entry in Finally falls back to its default
-                ' texts. If the stripped XML failed to load, there is no Comprobante table, and
-                ' the resulting exception is logged like any other failure.
+                ' texts. A withholding document (a Retenciones table) takes the first branch. If
+                ' the stripped XML failed to load, there is neither table, and the resulting
+                ' exception is logged like any other failure.
                 If DataSetComprobante.Tables.Contains("Retenciones") OrElse DataSetComprobante.Tables("Comprobante").Rows(0)("Version").ToString = "2.2" Then
                     With Info
                         ' BeginEdit pairs with the EndEdit in Finally, which runs on every path.
