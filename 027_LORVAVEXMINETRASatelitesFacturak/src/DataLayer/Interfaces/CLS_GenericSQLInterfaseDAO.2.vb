@@ -407,7 +407,6 @@ Namespace DataLayer.Interfaces
         ''' </summary>
         Function GetGenericSQLOperation(NoControl As String, Serie As String, RFC As String) As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo
             Dim dtEncabezado As DataTable
-            Dim SelectFields As String = "*"
             Dim oGenericInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = Nothing
             Try
                 Dim oStrBuilder As New System.Text.StringBuilder
