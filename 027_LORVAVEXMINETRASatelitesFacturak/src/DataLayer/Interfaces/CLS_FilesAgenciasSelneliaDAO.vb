@@ -518,8 +518,8 @@ Public Class CLS_FilesAgenciasSelneliaDAO
                                                     ' The header, all concept rows and the final SELECT
                                                     ' go to the server as one batch, and the header and
                                                     ' concept rows run in one transaction that any error
-                                                    ' rolls back. ISNULL guarantees a
-                                                    ' number, so CInt never receives DBNull.
+                                                    ' rolls back. ISNULL guarantees a number, so CInt
+                                                    ' never receives DBNull.
                                                     Dim OperacionId As Integer = CInt(SqlHelper.ExecuteScalar(Sql_Insert.ToString, Config.SystemConnectionString))
                                                     If OperacionId > 0 Then
                                                         ' Only a newly inserted operation gets the
