@@ -62,7 +62,7 @@ Namespace DataLayer
 
 			End If
 			_Sql.AppendLine(String.Format("DELETE FROM BOOK_CONTROL_{0};", m_BookName))
-			' Targets CAT_HELP.
+			' Clears CAT_HELP rows at or above 3000 for every book.
 			_Sql.AppendLine(String.Format("DELETE FROM CAT_HELP WHERE IDN_ID_REF >= 3000;"))
 			_Sql.AppendLine(String.Format("", m_BookName))
 			_Sql.AppendLine(String.Format("TRUNCATE TABLE {0};", m_BookName))
