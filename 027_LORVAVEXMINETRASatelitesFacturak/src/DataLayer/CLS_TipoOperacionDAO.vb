@@ -89,8 +89,12 @@ Namespace DataLayer
                 Dim BaseDAO As New CLS_BaseDataObject
                 Dim dtTemplate As DataTable = MOD_Funciones.GetHeaderTableSchema(BookName)
 
-                Dim MaestraTotal As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
-                Dim queryTotal As String = $"SELECT COUNT(*) FROM {MaestraTotal.GetHeaderTableName(BookName)}"
+                Dim Maestra As New CLS_MAESTRA With {
+                    .ConnectionString = ConnectionString
+                }
+
+                Dim TableName As String = Maestra.GetHeaderTableName(BookName)
+                Dim queryTotal As String = $"SELECT COUNT(*) FROM {TableName}"
                 Dim TotalRecords As Integer = BaseDAO.ExecuteScalar(queryTotal, Nothing, Nothing)
 
                 Dim AlterTableScript As String = String.Empty
@@ -100,7 +104,6 @@ Namespace DataLayer
                     Dim FieldIndex As Integer = 0
                     Dim FieldName As String = "Descripcion"
 
-                    Dim msg As String = "No se encontró la columna '" & FieldName & "' en la plantilla eFact_TipoOperacion."
                     Dim msgCreated As String = "Se creó la columna 'Descripcion' en la plantilla eFact_TipoOperacion"
 
                     If Not dtTemplate.Columns.Contains(FieldName) Then
@@ -116,7 +119,6 @@ Namespace DataLayer
 
                     FieldName = "Tipo_CFD"
 
-                    msg = "No se encontró la columna '" & FieldName & "' en la plantilla eFact_TipoOperacion."
                     msgCreated = "Se creó la columna 'Tipo_CFD' en la plantilla eFact_TipoOperacion"
 
                     If Not dtTemplate.Columns.Contains(FieldName) Then
@@ -128,12 +130,6 @@ Namespace DataLayer
                     MOD_Funciones.CheckFieldinTemplate(FieldIndex, Facturak.FieldType.Numero, FieldName, TotalRecords, msgCreated, 0)
 
                     If AlterTableScript.Trim() <> String.Empty Then
-
-                        Dim Maestra As New CLS_MAESTRA With {
-                            .ConnectionString = ConnectionString
-                        }
-
-                        Dim TableName As String = Maestra.GetHeaderTableName(BookName)
 
                         Dim Query = $"ALTER TABLE {TableName} ADD {AlterTableScript}"
 
