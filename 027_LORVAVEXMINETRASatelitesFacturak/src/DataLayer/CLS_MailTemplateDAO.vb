@@ -346,7 +346,6 @@ Public Class CLS_MailTemplateDAO
         Dim TemplateFieldUI As String
         Dim Datatable As System.Data.DataTable
         Dim ColCount As Integer
-        Dim AddCommandText As String
         Dim ClientBO As CLS_MAESTRA
         Dim HeaderTablename As String
 
@@ -362,8 +361,6 @@ Public Class CLS_MailTemplateDAO
             ClientBO = New CLS_MAESTRA
             ClientBO.ConnectionString = ConnectionString
             HeaderTablename = ClientBO.GetHeaderTableName(CLS_MailTemplateDAO.BookName)
-
-            AddCommandText = "INSERT INTO {0} (Operation_Type, {1}) VALUES ({2}, {3})"
 
             If Datatable IsNot Nothing Then
                 If Datatable.Columns.Count > 0 Then
