@@ -65,10 +65,10 @@ Public Class CLS_SerieBAL
         Try
             If SerieInfo IsNot Nothing Then
                 Dim SendResult As Integer
-                ' Hyphens are stripped from the whole path, TempDirectory included, not only from
-                ' the RFC. TempDirectory is concatenated without a separator, so it must already
+                ' Hyphens are stripped from the RFC and file name only, not from TempDirectory.
+                ' TempDirectory is concatenated without a separator, so it must already
                 ' end with one.
-                Dim FileName As String = Replace(gSystemConfig.TempDirectory & SerieInfo.Rfc & "Request.lf", "-", "")
+                Dim FileName As String = gSystemConfig.TempDirectory & Replace(SerieInfo.Rfc & "Request.lf", "-", "")
 
                 Dim MailCollection() As String = {LorvavexRequestFoliosMail}
                 Dim AttachCollection() As String = {FileName}
@@ -160,9 +160,9 @@ Public Class CLS_SerieBAL
 
                 If String.IsNullOrEmpty(FinalPath) = False Then
 
-                    ' With FinalPath, hyphens are removed from the combined path, but the
+                    ' With FinalPath, hyphens are removed from the file name only, and the
                     ' directory created below is FinalPath exactly as given.
-                    FileName = IO.Path.Combine(FinalPath, FileName).Replace("-", "")
+                    FileName = IO.Path.Combine(FinalPath, FileName.Replace("-", ""))
 
                     If Not IO.Directory.Exists(FinalPath) Then
                         IO.Directory.CreateDirectory(FinalPath)
@@ -170,7 +170,7 @@ Public Class CLS_SerieBAL
                 Else
                     ' Without FinalPath the file goes to TempDirectory. As in SendFoliosRequest,
                     ' TempDirectory must end with a separator.
-                    FileName = Replace(String.Format("{0}{1}", gSystemConfig.TempDirectory, FileName), "-", "")
+                    FileName = String.Format("{0}{1}", gSystemConfig.TempDirectory, Replace(FileName, "-", ""))
                     If Not IO.Directory.Exists(gSystemConfig.TempDirectory) Then
                         IO.Directory.CreateDirectory(gSystemConfig.TempDirectory)
                     End If
@@ -249,10 +249,8 @@ Public Class CLS_SerieBAL
             filtro = String.Format("RFC='{0}' and NoAprobacion='{1}' and AnoAprobacion='{2}' and Serie='{3}'", New String() {emisorRFC.Trim, numAprobac.Trim, anioAprobac.Trim, serie.Trim})
             arr = SeriesSat.Select(filtro)
             If arr IsNot Nothing AndAlso arr.Length > 0 Then
-                ' Only the first row's year is compared, and against the untrimmed anioAprobac.
-                ' Trailing spaces in the argument therefore produce the year mismatch message even
-                ' when the filter matched.
-                If arr(0).Item("AnoAprobacion").ToString.Trim = anioAprobac Then
+                ' Only the first row's year is compared, against the trimmed anioAprobac.
+                If arr(0).Item("AnoAprobacion").ToString.Trim = anioAprobac.Trim Then
                     For i As Integer = 0 To arr.Length - 1
                         If arr(i)("Serie").ToString.Trim = serie.Trim Then
                             ' Both bounds are inclusive. With a range of 1..500, folio 500 passes
@@ -288,9 +286,9 @@ Public Class CLS_SerieBAL
     ''' past 80% used.
     ''' </summary>
     Public Function NotifyCantidadFolios(ByVal NextFolio As Long, ByVal SerieInfo As CLS_SerieInfo, ByVal GeneralCfg As CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo) As Boolean
-        ' Division is floating point and the result is rounded to Long. For example, NextFolio 850
-        ' with LastFolio 1000 gives 85 and warns, while 800 gives exactly 80 and does not.
-        Dim porcentaje As Long = (NextFolio / SerieInfo.LastFolio) * 100
+        ' Division is floating point and the result is rounded to Long. For example, with folios
+        ' 1 to 1000, NextFolio 850 gives 85 and warns, while 800 gives 80 and does not.
+        Dim porcentaje As Long = ((NextFolio - SerieInfo.FirstFolio) / (SerieInfo.LastFolio - SerieInfo.FirstFolio + 1)) * 100
 
         If porcentaje > 80 Then
             Dim fecha As Date
