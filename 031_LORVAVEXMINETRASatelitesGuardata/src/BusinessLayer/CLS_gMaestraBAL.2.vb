@@ -147,7 +147,7 @@ Namespace BusinessLayer
                     ' This second write persists IdPDF, which is only known after the insert. It
                     ' runs even when no PDF was attached.
                     If Transaction Is Nothing Then
-                        m_gMaestraDAL.Update(gMaestraInfo)
+                        m_gMaestraDAL.Update(gMaestraInfo, conn)
                     Else
                         m_gMaestraDAL.Update(gMaestraInfo, Transaction)
                     End If
