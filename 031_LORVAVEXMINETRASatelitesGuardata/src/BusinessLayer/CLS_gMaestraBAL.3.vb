@@ -457,7 +457,7 @@ Partial Public Class CLS_gMaestraBAL
 
         ' Only Satellite 0 selects the Guardata procedure. Every other value selects the AuditaNET
         ' procedure.
-        Dim oQuery As String = If(Satellite = 0, "EXEC SP_RPT_Guardata_Comprobantes @FHAINI,@FHAFIN ,@ORIGEN", "EXEC SP_RPT_AuditaNET_Comprobantes @FHAINI,@FHAFIN ,@ORIGEN")
+        Dim oQuery As String = If(Satellite = 0, "EXEC SP_RPT_Guardata_Comprobantes @FECHA_I,@FECHA_F ,@ORIGEN", "EXEC SP_RPT_AuditaNET_Comprobantes @FECHA_I,@FECHA_F ,@ORIGEN")
 
         Dim oBalReport As New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
         Dim oReportName As String = String.Empty
