@@ -275,7 +275,7 @@ Namespace BusinessLayer
                 End If
 
                 fileattachFO.AttachDate = Now
-                fileattachFO.FileName = If(Satellite = 0, "ResumenIngresoVsEgreso03_Guardata.rpt", "ResumenIngresoVsEgreso01.rpt")
+                fileattachFO.FileName = If(Satellite = 0, "ResumenIngresoVsEgreso03_Guardata.rpt", "ResumenIngresoVsEgreso02.rpt")
                 fileattachFO.FileData = ReportData
 
                 fileattachBO.Save(fileattachFO)
