@@ -460,17 +460,17 @@ Partial Public Class CLS_gMaestraBAL
 					' A PDF is looked for only when the insert returned an ID or a transaction was
 					' passed. Its name comes from the XML name with ".xml" swapped for ".pdf",
 					' e.g. "C:\in\A1.xml" gives path "C:\in\A1.pdf" and stored name "A1.pdf". The
-					' swap is case-sensitive.
+					' swap ignores case.
 					If nId > 0 Or Transaction IsNot Nothing Then
-						If System.IO.File.Exists(FullFileNAme.Replace(".xml", ".pdf")) Then
+						If System.IO.File.Exists(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)) Then
 							Dim oFileAttachBal As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
 							oFileAttachBal.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
 							Dim oFileAttachInfo As New CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
 							oFileAttachInfo.AttachDate = Now.Date
 							oFileAttachInfo.IdSec = nId
 							oFileAttachInfo.ProgramSec = "GuardataPDF"
-							oFileAttachInfo.FileName = FullFileNAme.Split("\"c).Last.Replace(".xml", ".pdf")
-							oFileAttachInfo.FileData = IO.File.ReadAllBytes(FullFileNAme.Replace(".xml", ".pdf"))
+							oFileAttachInfo.FileName = System.Text.RegularExpressions.Regex.Replace(FullFileNAme.Split("\"c).Last, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+							oFileAttachInfo.FileData = IO.File.ReadAllBytes(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
 							oFileAttachInfo.ContentType = "PDF"
 							Dim nFileId As Integer = oFileAttachBal.Save(oFileAttachInfo)
 							' IdPDF changes only when the attachment save returns a positive ID;
