@@ -489,10 +489,9 @@ Namespace BusinessLayer
                     ' type, and its time part is dropped. Day 7 of month 5 of a year becomes the
                     ' four-digit year followed by "05" and "07", eight digits with no separators.
                     If DateTime.TryParse(NewValue, dateFecha) Then
-                        ' In this format string "/" stands for the current culture's date
-                        ' separator. The Replace below removes it only where that separator is
-                        ' "/".
-                        NewValue = dateFecha.ToString("yyyy/MM/dd")
+                        ' The date is formatted with the invariant culture, so "/" is written as
+                        ' a literal slash and the Replace below always removes it.
+                        NewValue = dateFecha.ToString("yyyy/MM/dd", Global.System.Globalization.CultureInfo.InvariantCulture)
                         NewValue = NewValue.Replace("/", "")
                     End If
                     ' The token is upper-cased before matching, and String.Replace is
