@@ -228,6 +228,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     ProcessId = dbButtons.Save(current)
                 End If
 
+                Return True
             End If
 
         End Function
@@ -483,6 +484,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     ProcessId = dbButtons.Save(current)
                 End If
 
+                Return True
             End If
 
         End Function
