@@ -62,7 +62,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                         Return ""
                 End Select
 
-                btnImage.Save(TempImagePath)
+                Try
+                    btnImage.Save(TempImagePath)
+                Finally
+                    btnImage.Dispose()
+                End Try
 
                 Return TempImagePath
             Catch ex As Exception
