@@ -78,12 +78,12 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                                 .Paridad = IIf(Val(Pago.TipoCambioP) <= 0, 1, Val(Pago.TipoCambioP))
                                 .Moneda = Pago.MonedaP
                                 ' When the payment and the document use different currencies, the
-                                ' rate is derived from the amounts. For example, a payment Monto
-                                ' of 1000 against an ImpPagado of 50 gives a Paridad of 20, which
-                                ' replaces the TipoCambioP value set above.
-                                If Pago.MonedaP <> DocRelInfo.MonedaDR Then
+                                ' rate is derived from the document's TipoCambioDR. For example, a
+                                ' TipoCambioDR of 0.05 gives a Paridad of 20, which replaces the
+                                ' TipoCambioP value set above.
+                                If Pago.MonedaP <> DocRelInfo.MonedaDR AndAlso Val(DocRelInfo.TipoCambioDR) > 0 Then
                                     'Recalculo el tipo de cambio, Documentos en Diferente Moneda
-                                    .Paridad = Pago.Monto / CDbl(DocRelInfo.ImpPagado)
+                                    .Paridad = 1 / Val(DocRelInfo.TipoCambioDR)
                                 End If
                                 ' MontoXML carries the document's own exchange rate, not an
                                 ' amount, and it also defaults to 1 when that rate is not
