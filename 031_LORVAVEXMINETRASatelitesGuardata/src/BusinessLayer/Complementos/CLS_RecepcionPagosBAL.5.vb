@@ -63,10 +63,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' exists. Otherwise the button is still saved, without an icon.
                 IconPath = GetResourceIcon_Path("BtnTimbRet")
                 If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
+                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
+                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
+                End If
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -96,10 +98,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 IconPath = GetResourceIcon_Path("BtnVerXML")
                 If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
+                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
+                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
+                End If
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -128,10 +132,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 IconPath = GetResourceIcon_Path("BtnExpXML")
                 If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
+                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
+                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
+                End If
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -160,10 +166,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 IconPath = GetResourceIcon_Path("BtnExpPDF")
                 If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
+                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
+                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
+                End If
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -196,10 +204,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 IconPath = GetResourceIcon_Path("RPT")
                 If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
+                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
+                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
+                End If
             Else
                 ' Unlike the other four buttons, enabled invoice buttons are rewritten on every
                 ' call. Every match, not just the first, gets parameters that follow the current
@@ -210,6 +220,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 Next
             End If
 
+            Result = True
         End If
 
         Return Result
