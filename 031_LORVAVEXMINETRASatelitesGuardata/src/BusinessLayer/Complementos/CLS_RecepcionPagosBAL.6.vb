@@ -245,6 +245,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 MessageBox.Show("Error al suprimir el pago", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         End If
+        Return CInt(v_resul)
     End Function
 
     Public Function GetComplementoByNumDocMulti(ByVal Num_Doc As Integer, ByVal BookID As Integer) As List(Of CLS_Pago)
