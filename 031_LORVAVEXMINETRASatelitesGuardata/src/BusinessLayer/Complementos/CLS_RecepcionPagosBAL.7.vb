@@ -312,12 +312,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' still lets the save run.
                 If Not String.IsNullOrEmpty(ImagePath) Then
                     If File.Exists(ImagePath) Then
-                        eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
                         eButtonFold.IconPath = ImagePath
                     End If
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
+                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -357,12 +357,12 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                 If Not String.IsNullOrEmpty(ImagePath) Then
                     If File.Exists(ImagePath) Then
-                        eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
                         eButtonFold.IconPath = ImagePath
                     End If
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
+                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -403,12 +403,12 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                 If Not String.IsNullOrEmpty(ImagePath) Then
                     If File.Exists(ImagePath) Then
-                        eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
                         eButtonFold.IconPath = ImagePath
                     End If
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
+                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -449,12 +449,12 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                 If Not String.IsNullOrEmpty(ImagePath) Then
                     If File.Exists(ImagePath) Then
-                        eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
                         eButtonFold.IconPath = ImagePath
                     End If
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
+                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -495,12 +495,12 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                 If Not String.IsNullOrEmpty(ImagePath) Then
                     If File.Exists(ImagePath) Then
-                        eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
                         eButtonFold.IconPath = ImagePath
                     End If
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
+                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -540,6 +540,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
             End If
             '-------------------------------------------------------------------------------
+            Return True
         End If
     End Function
 
