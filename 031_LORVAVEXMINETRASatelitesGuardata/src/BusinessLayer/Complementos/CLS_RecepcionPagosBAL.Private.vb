@@ -34,7 +34,8 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                             .Version = "3.3"
                     End Select
                     ' Building the date from its parts drops the fraction of a second.
-                    .Fecha = New DateTime(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                    Dim _Ahora As DateTime = Now
+                    .Fecha = New DateTime(_Ahora.Year, _Ahora.Month, _Ahora.Day, _Ahora.Hour, _Ahora.Minute, _Ahora.Second)
                     .SubTotal = OperacionInfo.Subtotal
                     .Moneda = OperacionInfo.Moneda
                     .Total = OperacionInfo.TotalImporte
