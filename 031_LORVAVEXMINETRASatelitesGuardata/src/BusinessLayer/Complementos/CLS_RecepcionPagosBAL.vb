@@ -123,6 +123,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                 End If
             End If
 
+            Return lnIdPAG
         End Function
 
         Public Function GetOrCreateSubsetPagosRecibidos() As CLS_SubsetInfo
@@ -214,7 +215,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
             Try
 
                 Dim SubsetBAL As New CLS_SubSet
-                Dim subset As CLS_SubsetInfo = SubsetBAL.GetSubSetConfiguration(m_DefaultSubsetOperacion)
+                Dim subset As CLS_SubsetInfo = SubsetBAL.GetSubSetConfiguration($"{m_DefaultSubsetOperacion}{If(Satellite = 0, "Guardata", "AuditaNET")}")
 
                 If subset IsNot Nothing Then
                     'Obtener la configuracion, y validar que contenga el registro del detalle asociado, por que si no un usuario pudo haberlo modificado
