@@ -240,7 +240,8 @@ Namespace BusinessLayer.Importacion
                                                                                                    ' products are loaded after the invoice transaction
                                                                                                    ' has committed, on separate connections, so their
                                                                                                    ' failures do not roll back the invoices.
-                                                                                                   ImportBooksAdicionales(LoaderDataSet.GetDsAditionals(), Me.ConnectionString)
+                                                                                                   Dim msAditionals As String = ImportBooksAdicionales(LoaderDataSet.GetDsAditionals(), Me.ConnectionString)
+                                                                                                   If Not String.IsNullOrEmpty(msAditionals) Then msError &= msAditionals
 
                                                                                                    Return dsReturn
                                                                                                End Function)
@@ -522,7 +523,7 @@ Namespace BusinessLayer.Importacion
                         NewID_OrdenDeCompraAddenda -= 1
 
                         For Each row As DataRow In dataToImport.Tables("AddendaNumOrden").Rows
-                            row("NUM_DOC") = NewID_OrdenDeCompraAddenda + If(row("NUM_DOC") <> DBNull.Value, System.Convert.ToInt32(row("NUM_DOC").ToString), 0)
+                            row("NUM_DOC") = NewID_OrdenDeCompraAddenda + If(row("NUM_DOC") IsNot DBNull.Value, System.Convert.ToInt32(row("NUM_DOC").ToString), 0)
                         Next
 
                     Case "ComercioExterior"
@@ -608,6 +609,7 @@ Namespace BusinessLayer.Importacion
 
                     Case "UUIDRelacionadoCFDI"
                         NewIdRelation = _gMaestraDAL.GetFolioOnly(config.BookDestino, connection, transacConnection)
+                        NewIdRelation -= 1
 
                         For Each row As DataRow In dataToImport.Tables("UUIDRelacionadoCFDI").Rows
                             ' Related UUID rows point at their relation-type row through
@@ -943,7 +945,7 @@ Namespace BusinessLayer.Importacion
                                     ' The procedure reports a failure as text in the first cell of
                                     ' its result, and any non-empty value is treated as an error.
                                     If dt IsNot Nothing AndAlso dt.Rows.Count > 0 AndAlso
-                                       dt.Rows(0)(0) <> DBNull.Value AndAlso
+                                       dt.Rows(0)(0) IsNot DBNull.Value AndAlso
                                        Not String.IsNullOrEmpty(dt.Rows(0)(0).ToString) Then
 
                                         Throw New Exception(dt.Rows(0)(0).ToString)
@@ -977,6 +979,7 @@ Namespace BusinessLayer.Importacion
                 Return MessageErrors
 
             Catch ex As System.Exception
+                Return ex.Message
             End Try
 
             Return String.Empty
