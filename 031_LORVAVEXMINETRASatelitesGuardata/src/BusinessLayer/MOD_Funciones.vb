@@ -449,7 +449,7 @@ Public Module MOD_Funciones
                     If retVal < 0 Then Throw New Exception("Ocurrió un problema por lo cual no se pudo crear la plantilla.")
                     ' Continues with the new template Id. The called overload checks the name
                     ' again before saving.
-                    Return CreateBook(BookName, Description, IsForModule, template, False, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                    Return CreateBook(BookName, Description, IsForModule, template, Interno, ConnectionString)
                 End With
             Else
                 Throw New Exception("Ya existe un book con ese nombre.")
@@ -600,8 +600,8 @@ Public Module MOD_Funciones
                 Return False
             End If
         Else
-            ' The hour must have two digits: "9:30" has length 4 and fails. Only the first five
-            ' characters are checked below, so anything in positions 6 to 8 is accepted as is.
+            ' The hour must have two digits: "9:30" has length 4 and fails. Anything after the
+            ' minutes must be ":ss" with seconds from 00 to 59.
             If Len(strTime) < 5 Or Len(strTime) > 8 Then ' 5 is the minimum number for hh:mm and  8 is the maximum hh:mm:ss
                 Return False
             Else
@@ -625,6 +625,9 @@ Public Module MOD_Funciones
                     Return False
                 End If
                 If strMM < "0" Or strMM > "59" Then
+                    Return False
+                End If
+                If Len(strTime) > 5 AndAlso Not (strTime.Substring(5) Like ":[0-5][0-9]") Then
                     Return False
                 End If
                 Return True
