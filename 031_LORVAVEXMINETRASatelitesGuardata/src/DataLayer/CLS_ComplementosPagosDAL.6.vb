@@ -328,17 +328,16 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                             .Width = 200
                             .ActualizaChecka = "Si"
                             .Nom_Col = DatoGen
-                            ' The column is added only when the definition is new. This step does
-                            ' not consult the schema check above. It therefore expects the column
-                            ' and its definition row to be missing together, and an ALTER on a
-                            ' column that already exists fails here.
+                            ' The column is added only when the definition is new. The ALTER uses
+                            ' the script built from the schema check above, so a column that
+                            ' already exists is not added again.
                             If .Id_Dato01 = 0 Then
 
                                 Try
-                                    If Not String.IsNullOrWhiteSpace(Binding_Field_Script) Then
+                                    If Not String.IsNullOrWhiteSpace(BuildingScript) Then
                                         Dim Mae As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
                                         Dim DOC_HeadTable As String = Mae.GetHeaderTableName(BookName)
-                                        query = String.Format("ALTER TABLE {0} ADD {1}", DOC_HeadTable, Binding_Field_Script)
+                                        query = String.Format("ALTER TABLE {0} ADD {1}", DOC_HeadTable, BuildingScript)
                                         SqlHelper.ExecuteNonQuery(query, CONFIG.SystemConnectionString, 9999)
                                     End If
                                 Catch ex As Exception
@@ -431,10 +430,10 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                             If .Id_Dato01 = 0 Then
 
                                 Try
-                                    If Not String.IsNullOrWhiteSpace(Binding_Field_Script) Then
+                                    If Not String.IsNullOrWhiteSpace(BuildingScript) Then
                                         Dim Mae As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
                                         Dim DOC_HeadTable As String = Mae.GetHeaderTableName(BookName)
-                                        query = String.Format("ALTER TABLE {0} ADD {1}", DOC_HeadTable, Binding_Field_Script)
+                                        query = String.Format("ALTER TABLE {0} ADD {1}", DOC_HeadTable, BuildingScript)
                                         SqlHelper.ExecuteNonQuery(query, CONFIG.SystemConnectionString, 9999)
                                     End If
                                 Catch ex As Exception
