@@ -48,8 +48,8 @@ Partial Public Class CLS_ComplementosPagosDAL
             CmpDef = "[" & CmpName & "] nvarchar(100)"
             CmpDoc = "Retencion del Pago"
 
-            ' This check only builds NewFields. The ALTER TABLE below depends on Id_Dato01, not on
-            ' whether the column is already in the schema.
+            ' This check builds NewFields. The ALTER TABLE below runs only when Id_Dato01 is 0 and
+            ' the column is not already in the schema.
             If Not DtSchema.Columns.Contains(CmpName) Then
                 NewFields &= IIf(NewFields.Trim = "", CmpDef, ", " & CmpDef)
             End If
@@ -93,13 +93,12 @@ Partial Public Class CLS_ComplementosPagosDAL
                 ' nothing is written.
                 If .Id_Dato01 = 0 Then
                     Try
-                        If Not String.IsNullOrWhiteSpace(CmpDef) Then
+                        If Not String.IsNullOrWhiteSpace(CmpDef) AndAlso Not DtSchema.Columns.Contains(CmpName) Then
                             Dim mDAL As New eBook.DataLayer.CLS_MAESTRA
                             mDAL.ConnectionString = ConnectionString
                             Dim HeaderTable As String = mDAL.GetHeaderTableName(BookName)
-                            ' The column is added before the definition is inserted. If the column
-                            ' already exists, SQL Server rejects the ALTER, the exception below is
-                            ' raised, and Insert never runs.
+                            ' The column is added before the definition is inserted, unless it is
+                            ' already in the header table.
                             Cadena = String.Format("ALTER TABLE {0} ADD {1}", HeaderTable, CmpDef)
                             SqlHelper.ExecuteNonQuery(Cadena, CONFIG.SystemConnectionString, 9999)
                         End If
@@ -108,7 +107,7 @@ Partial Public Class CLS_ComplementosPagosDAL
                         ' header table name and column are visible to the caller.
                         Throw New Exception(String.Format("Error: Al intentar ejecutar el siguiente script: {0}{1}{2}", Cadena, vbCrLf, ex.Message))
                     End Try
-                    ' Insert runs only after a successful ALTER. If Insert fails, the new column
+                    ' Insert runs only after a successful or skipped ALTER. If Insert fails, the new column
                     ' stays in the header table.
                     .Insert()
                 End If
@@ -161,7 +160,7 @@ Partial Public Class CLS_ComplementosPagosDAL
                 .Nom_Col = CmpName
                 If .Id_Dato01 = 0 Then
                     Try
-                        If Not String.IsNullOrWhiteSpace(CmpDef) Then
+                        If Not String.IsNullOrWhiteSpace(CmpDef) AndAlso Not DtSchema.Columns.Contains(CmpName) Then
                             Dim mDAL As New eBook.DataLayer.CLS_MAESTRA
                             mDAL.ConnectionString = ConnectionString
                             Dim HeaderTable As String = mDAL.GetHeaderTableName(BookName)
@@ -218,7 +217,7 @@ Partial Public Class CLS_ComplementosPagosDAL
                 .Nom_Col = CmpName
                 If .Id_Dato01 = 0 Then
                     Try
-                        If Not String.IsNullOrWhiteSpace(CmpDef) Then
+                        If Not String.IsNullOrWhiteSpace(CmpDef) AndAlso Not DtSchema.Columns.Contains(CmpName) Then
                             Dim mDAL As New eBook.DataLayer.CLS_MAESTRA
                             mDAL.ConnectionString = ConnectionString
                             Dim HeaderTable As String = mDAL.GetHeaderTableName(BookName)
@@ -277,7 +276,7 @@ Partial Public Class CLS_ComplementosPagosDAL
                     .ActualizaChecka = True
                     If .Id_Num = 0 Then
                         Try
-                            If Not String.IsNullOrWhiteSpace(CmpDef) Then
+                            If Not String.IsNullOrWhiteSpace(CmpDef) AndAlso Not DtSchema.Columns.Contains(CmpName) Then
                                 Dim mDAL As New eBook.DataLayer.CLS_MAESTRA
                                 mDAL.ConnectionString = ConnectionString
                                 Dim HeaderTable As String = mDAL.GetHeaderTableName(BookName)
@@ -336,7 +335,7 @@ Partial Public Class CLS_ComplementosPagosDAL
                 .Nom_Col = CmpName
                 If .Id_Dato01 = 0 Then
                     Try
-                        If Not String.IsNullOrWhiteSpace(CmpDef) Then
+                        If Not String.IsNullOrWhiteSpace(CmpDef) AndAlso Not DtSchema.Columns.Contains(CmpName) Then
                             Dim mDAL As New eBook.DataLayer.CLS_MAESTRA
                             mDAL.ConnectionString = ConnectionString
                             Dim HeaderTable As String = mDAL.GetHeaderTableName(BookName)
@@ -429,11 +428,11 @@ Partial Public Class CLS_ComplementosPagosDAL
                 .ActualizaChecka = "Si"
                 .Nom_Col = CmpName
                 ' The ALTER and Insert run only when Id_Dato01 is 0, as in the withheld-tax check.
-                ' An existing column with no definition makes the ALTER fail and raises the
-                ' wrapped exception.
+                ' An existing column with no definition skips the ALTER and only the definition
+                ' is inserted.
                 If .Id_Dato01 = 0 Then
                     Try
-                        If Not String.IsNullOrWhiteSpace(CmpDef) Then
+                        If Not String.IsNullOrWhiteSpace(CmpDef) AndAlso Not DtSchema.Columns.Contains(CmpName) Then
                             Dim mDAL As New eBook.DataLayer.CLS_MAESTRA
                             mDAL.ConnectionString = ConnectionString
                             Dim HeaderTable As String = mDAL.GetHeaderTableName(BookName)
@@ -488,7 +487,7 @@ Partial Public Class CLS_ComplementosPagosDAL
                     .ActualizaChecka = True
                     If .Id_Num = 0 Then
                         Try
-                            If Not String.IsNullOrWhiteSpace(CmpDef) Then
+                            If Not String.IsNullOrWhiteSpace(CmpDef) AndAlso Not DtSchema.Columns.Contains(CmpName) Then
                                 Dim mDAL As New eBook.DataLayer.CLS_MAESTRA
                                 mDAL.ConnectionString = ConnectionString
                                 Dim HeaderTable As String = mDAL.GetHeaderTableName(BookName)
