@@ -365,7 +365,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                                     Throw New FormatException("ComprobanteBookId and ComprobanteId must be numeric.")
                                 End If
                                 Sql = "select UUID from dbENC" + ComprobanteBookId + " where num_doc =" + ComprobanteId
-                                FacturasTable = ExecuteDatatable(Sql, Nothing, Nothing)
+                                FacturasTable = gFacturas.ExecuteDatatable(Sql, Nothing, Nothing)
                                 ' A payment whose invoice row is not found adds nothing, so the
                                 ' result can hold fewer rows than PagosTable.
                                 If FacturasTable IsNot Nothing AndAlso FacturasTable.Rows.Count > 0 Then
@@ -432,6 +432,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                 mngr.ConnectionString = ConnectionString
 
                 HeaderTableName = mngr.GetHeaderTableName(m_BookName)
+                If String.IsNullOrEmpty(HeaderTableName) Then Return ResultsObject
                 Sql = String.Format("select * from {0} where (num_doc > 0) and (OperacionGenericId={1});", HeaderTableName, GenericOperationId)
 
                 ResultsTable = ExecuteDatatable(Sql, Nothing, Nothing)
@@ -587,8 +588,8 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
 
                 TmpEntity.RFC = CStr(row.Item("RFC"))
                 TmpEntity.IsGenerated = CStr(row.Item("IsGenerated"))
-                TmpEntity.ComprobanteId = CStr(row.Item("ComprobanteId"))
-                TmpEntity.ComprobanteBookId = CStr(row.Item("ComprobanteBookId"))
+                TmpEntity.ComprobanteId = CStr(IIf(IsDBNull(row.Item("ComprobanteId")), "", row.Item("ComprobanteId")))
+                TmpEntity.ComprobanteBookId = CStr(IIf(IsDBNull(row.Item("ComprobanteBookId")), "", row.Item("ComprobanteBookId")))
 
 
             End If
