@@ -108,7 +108,7 @@ Partial Public Class CLS_ComprobanteDAO
             End With
 
             ' The returned value is taken as the new row's id and becomes the method's result.
-            Dim ComprobanteId As Integer = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(Book_Name, FieldValuesList, Nothing, ConnectionString)
+            Dim ComprobanteId As Integer = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(Book_Name, FieldValuesList, Nothing, Transaction, ConnectionString)
 
             ComprobanteInfo.Id = ComprobanteId
             ComprobanteInfo.ComprobanteBookId = ComprobanteBookId
