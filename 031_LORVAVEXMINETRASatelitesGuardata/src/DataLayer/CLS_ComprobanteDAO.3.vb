@@ -114,7 +114,7 @@ Partial Public Class CLS_ComprobanteDAO
                 l_ls_FVs.Add(New CLS_FieldValues("AgrupacionId", .AgrupacionId, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
             End With
 
-            Dim l_Result As Integer = eBOOK.DataLayer.Functions.UpdateinBook(Book_Name, l_ls_FVs, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
+            Dim l_Result As Integer = eBOOK.DataLayer.Functions.UpdateinBook(Book_Name, l_ls_FVs, Nothing, ComprobanteInfo.Id, Transaction, Me.ConnectionString)
 
             ' The book id is set even when no row was updated. Callers need the return value, not
             ' this property, to know whether the save succeeded.
