@@ -108,6 +108,7 @@ Namespace DataLayer
                                                                                           ComprobanteInfo.Id, ConnectionString)
                 Return methodReturnValue
             Catch ex As Exception
+                Throw
 
             End Try
         End Function
@@ -260,6 +261,8 @@ Namespace DataLayer
                     Comprobanterow.Append(.IsCancelled.ToString)
                     Comprobanterow.Append("|")
                 End With
+
+                UpdateMonthlyReportRow = Comprobanterow.ToString()
 
 
             Catch ex As Exception
