@@ -491,8 +491,8 @@ Namespace DataLayer
             Dim Item As CLS_ComprobanteInfo = Nothing
 
             Try
-                ' Only NoControl is checked for Nothing before the search starts.
-                If Not NoControl Is Nothing Then
+                ' NoControl and SerieName are checked for Nothing before the search starts.
+                If Not NoControl Is Nothing AndAlso Not SerieName Is Nothing Then
                     'Obtenemos los bloques especiales que almacenan comprobantes
                     strSQL = "select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc"
                     DatSet = SqlHelper.ExecuteDatatable(strSQL, ConnectionString)
