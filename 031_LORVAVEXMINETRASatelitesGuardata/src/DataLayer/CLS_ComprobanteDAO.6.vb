@@ -258,7 +258,7 @@ Namespace DataLayer
                 If Not String.IsNullOrEmpty(UUID) Then
                     'Obtiene las tablas de encabezado de los books de aplica a facturación eléctronica
                     Dim sSQL As String = "select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc"
-                    Dim oTables As DataTable = SqlHelper.ExecuteDatatable(sSQL, ConnectionString)
+                    Dim oTables As DataTable = Transaction.ExecuteDatable(sSQL)
 
                     Dim sSqlStatement As New StringBuilder
 
@@ -274,7 +274,7 @@ Namespace DataLayer
                     End If
 
                     If Not String.IsNullOrEmpty(sSqlStatement.ToString.Trim) = True Then
-                        Dim oData As DataTable = SqlHelper.ExecuteDatatable(sSqlStatement.ToString, ConnectionString, 600)
+                        Dim oData As DataTable = Transaction.ExecuteDatable(sSqlStatement.ToString)
                         If oData IsNot Nothing AndAlso oData.Rows.Count > 0 Then
                             Result = GetComprobante(oData.Rows(0))
                             Exit Try
@@ -477,8 +477,8 @@ Namespace DataLayer
                         ' Truncating InvoiceDate to midnight lets every invoice from the cut-off
                         ' day pass, including one issued late that day, which a plain comparison
                         ' against the midnight cut-off would drop. The cut-off goes to the server
-                        ' as month-first text.
-                        sSqlStatement.AppendLine($"select InvoiceDate as Fecha, FolioSeries as Serie, FolioNumber as Folio, IsCancelled as EstaCancelado, ReceptorRFC as RFC, ReceptorName as RazonSocial, Total, UUID from {oRow("tab_enc").ToString.Trim} where dateadd(dd, datediff(dd, 0, invoicedate), 0) <= '{FechaCorte.ToString("MM/dd/yyyy")}' and num_doc > 0")
+                        ' as yyyyMMdd text, which does not depend on the server language.
+                        sSqlStatement.AppendLine($"select InvoiceDate as Fecha, FolioSeries as Serie, FolioNumber as Folio, IsCancelled as EstaCancelado, ReceptorRFC as RFC, ReceptorName as RazonSocial, Total, UUID from {oRow("tab_enc").ToString.Trim} where dateadd(dd, datediff(dd, 0, invoicedate), 0) <= '{FechaCorte.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)}' and num_doc > 0")
                     End If
                 Next
             End If
