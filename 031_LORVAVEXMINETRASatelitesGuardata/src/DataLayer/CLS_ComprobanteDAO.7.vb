@@ -92,9 +92,11 @@ Namespace DataLayer
                         End If
 
                         Return list
+                    Else
+                        Throw New Exception(String.Format("No pude encontrar la tabla de encabezado del book {0}", BookName_Main))
                     End If
                 Else
-                    Throw New Exception(String.Format("No pude encontrar la tabla de encabezado del book {0}", BookName))
+                    Throw New Exception("No recibí los parámetros necesarios para ejecutar esta función")
                 End If
             Catch ex As Exception
                 Dim ErrorMessage As String = String.Format("CLS_ComprobanteDAO.FindBy: {0}", ex.Message)
@@ -229,10 +231,15 @@ Namespace DataLayer
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
 
-                    selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento, OperationType from {0} where (num_doc>0)and(ReceptorRFC='{1}')", TableName, Funciones.sqlEscape(ClientRFC))
-                    selectCmd &= IIf(TotalTables > UnionMarkIndex, String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                    If Not String.IsNullOrEmpty(TableName) Then
+                        selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                        selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento, OperationType from {0} where (num_doc>0)and(ReceptorRFC='{1}')", TableName, Funciones.sqlEscape(ClientRFC))
+                    End If
                     UnionMarkIndex += 1
                 Next
+                If String.IsNullOrEmpty(selectCmd) Then
+                    Return New DataTable()
+                End If
                 selectCmd += String.Format("{0}{1}ORDER BY InvoiceDate DESC", vbCrLf, Space(1))
 
                 'Regresando resultados
