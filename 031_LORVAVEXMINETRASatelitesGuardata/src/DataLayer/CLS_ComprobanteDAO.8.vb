@@ -17,9 +17,9 @@ Partial Public Class CLS_ComprobanteDAO
             sql.AppendLine("declare @BookId numeric(18,0)")
             sql.AppendLine("declare @sql nvarchar(1000)")
             sql.AppendLine()
-            ' ##DATOS is a global temporary table visible to every session, so only one run of
-            ' this batch can hold the name at a time. The batch drops it after the final select.
-            sql.AppendLine("create table ##DATOS")
+            ' #DATOS is a local temporary table private to the session running this batch; the
+            ' dynamic update below still sees it. The batch drops it after the final select.
+            sql.AppendLine("create table #DATOS")
             sql.AppendLine("(")
             sql.AppendLine("NUM_DOC numeric(18,0),")
             sql.AppendLine("USUARIO nvarchar(50),")
@@ -30,10 +30,10 @@ Partial Public Class CLS_ComprobanteDAO
             sql.AppendLine("InvoiceDate datetime,")
             sql.AppendLine("ReceptorRFC nvarchar(50),")
             sql.AppendLine("ReceptorName nvarchar(500),")
-            sql.AppendLine("SubTotal numeric(18,0),")
-            sql.AppendLine("Descuento numeric(18,0),")
-            sql.AppendLine("IVA numeric(18,0),")
-            sql.AppendLine("Total numeric(18,0),")
+            sql.AppendLine("SubTotal money,")
+            sql.AppendLine("Descuento money,")
+            sql.AppendLine("IVA money,")
+            sql.AppendLine("Total money,")
             sql.AppendLine("isSent bit,")
             sql.AppendLine("isCancelled bit,")
             sql.AppendLine("BookId numeric(18,0),")
@@ -42,7 +42,7 @@ Partial Public Class CLS_ComprobanteDAO
             sql.AppendLine("NoControl nvarchar(50)")
             sql.AppendLine(")")
             sql.AppendLine()
-            sql.AppendLine("insert ##DATOS(NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber,InvoiceDate,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent,isCancelled,BookId,OperationBookId,OperationId)")
+            sql.AppendLine("insert #DATOS(NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber,InvoiceDate,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent,isCancelled,BookId,OperationBookId,OperationId)")
             sql.AppendLine("{0}")
             sql.AppendLine()
             ' For each distinct OperationBookId, NoControl is copied from that book's header
@@ -51,7 +51,7 @@ Partial Public Class CLS_ComprobanteDAO
             sql.AppendLine("declare #CURSOR cursor local")
             sql.AppendLine("for")
             sql.AppendLine("select distinct(OperationBookId)")
-            sql.AppendLine("from ##DATOS")
+            sql.AppendLine("from #DATOS")
             sql.AppendLine("open #CURSOR")
             sql.AppendLine()
             sql.AppendLine("fetch #CURSOR into @BookId")
@@ -62,7 +62,7 @@ Partial Public Class CLS_ComprobanteDAO
             sql.AppendLine("begin")
             sql.AppendLine("set @sql = 'update TMP ")
             sql.AppendLine("set TMP.NoControl = BK.NoControl ")
-            sql.AppendLine("from ##DATOS TMP left join dbENC' + convert(nvarchar(10),@BookId) + ' BK on TMP.OperationId=BK.num_doc ")
+            sql.AppendLine("from #DATOS TMP left join dbENC' + convert(nvarchar(10),@BookId) + ' BK on TMP.OperationId=BK.num_doc ")
             sql.AppendLine("where (TMP.OperationBookId='+convert(nvarchar(10),@BookId)+');'")
             sql.AppendLine()
             sql.AppendLine("exec sp_executesql @sql")
@@ -74,9 +74,9 @@ Partial Public Class CLS_ComprobanteDAO
             sql.AppendLine("deallocate #CURSOR")
             sql.AppendLine()
             sql.AppendLine("select *")
-            sql.AppendLine("from ##DATOS")
+            sql.AppendLine("from #DATOS")
             sql.AppendLine()
-            sql.AppendLine("drop table ##DATOS")
+            sql.AppendLine("drop table #DATOS")
             Return sql.ToString
         Catch ex As Exception
             Throw ex
