@@ -138,7 +138,7 @@ Namespace DataLayer
                     fielvalues.Add(New CLS_FieldValues("IsCancelledInGuardata", IIf(.IsCancelledInGuardata, 1, 0), ModEnums.FieldType.IntType))
                     fielvalues.Add(New CLS_FieldValues("IDCliente", .IDCliente, ModEnums.FieldType.IntType))
                 End With
-                id = Functions.InsertinBook(Book_Name, fielvalues, Nothing, ConnectionString)
+                id = Functions.InsertinBook(Book_Name, fielvalues, Nothing, Transaction, ConnectionString)
 
                 ComprobanteInfo.Id = id
                 ComprobanteInfo.ComprobanteBookId = idlibro
