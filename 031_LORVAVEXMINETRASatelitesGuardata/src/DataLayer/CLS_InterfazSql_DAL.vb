@@ -183,10 +183,12 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                 End If
 
                 If Not String.IsNullOrEmpty(Filter) Then
-                    Filter = String.Format(" WHERE {0}", Filter)
+                    Filter = String.Format(" WHERE {0} and [XML] is not null", Filter)
+                Else
+                    Filter = " WHERE [XML] is not null"
                 End If
 
-                Dim Res As DataTable = SqlHelper.ExecuteDatatable(String.Format("select  {5} from {0} {1} and [XML] is not null ORDER BY {2} OFFSET {3} ROWS FETCH NEXT {4} ROWS ONLY ", TableName, Filter, ColumnOrder, Offset, Top, Columns), _ConnectionString)
+                Dim Res As DataTable = SqlHelper.ExecuteDatatable(String.Format("select  {5} from {0} {1} ORDER BY {2} OFFSET {3} ROWS FETCH NEXT {4} ROWS ONLY ", TableName, Filter, ColumnOrder, Offset, Top, Columns), _ConnectionString)
 
                 Return Res
 
@@ -204,7 +206,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                     Dim jobUpdateStatus = New StringBuilder
                     jobUpdateStatus.AppendFormat("UPDATE {0} SET {4} = '{1}' WHERE {2} IN({3})", TableName, If(ValueUpdate, String.Empty).Replace("'", "''"), ColumnKey, List, ColumnUpdate)
                     CLS_FileAccess.WriteTextFile(String.Format("{0}.txt", Date.Now.ToString("yyyyMMddhhmmss")), jobUpdateStatus.ToString)
-                    Dim Res As String = CStr(SqlHelper.ExecuteScalar(jobUpdateStatus.ToString, _ConnectionString))
+                    Dim Res As String = CStr(SqlHelper.ExecuteNonQuery(jobUpdateStatus.ToString, _ConnectionString))
                     Return Res
                 Else
                     Return CStr(0)
