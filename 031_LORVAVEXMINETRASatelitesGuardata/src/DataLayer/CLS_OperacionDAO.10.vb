@@ -34,8 +34,8 @@ Namespace DataLayer
                         ' NULL accounting folios come back as empty strings, never as Nothing.
                         OperacionInfo.cxcFolioPoliza = IIf(IsDBNull(dr("cxcFolioPoliza")), "", dr("cxcFolioPoliza").ToString)
                         OperacionInfo.cxcFolioPolizaCanc = IIf(IsDBNull(dr("cxcFolioPolizaCanc")), "", dr("cxcFolioPolizaCanc").ToString)
-                        OperacionInfo.FormaPago = IIf(Not IsDBNull(dr("FormaDePago").ToString), dr("FormaDePago").ToString, ".")
-                        OperacionInfo.MetodoPago = IIf(Not IsDBNull(dr("MetodoDePago").ToString), dr("MetodoDePago").ToString, ".")
+                        OperacionInfo.FormaPago = IIf(Not IsDBNull(dr("FormaDePago")), dr("FormaDePago").ToString, ".")
+                        OperacionInfo.MetodoPago = IIf(Not IsDBNull(dr("MetodoDePago")), dr("MetodoDePago").ToString, ".")
                     End If
                     Return OperacionInfo
                 Else
