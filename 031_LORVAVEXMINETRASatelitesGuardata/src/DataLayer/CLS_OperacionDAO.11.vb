@@ -52,11 +52,11 @@ Partial Public Class CLS_OperacionDAO
                     OperacionResultado = New CLS_OperacionInfo
                     OperacionResultado.Id = CInt(RowResult("num_doc"))
                     OperacionResultado.FechaFactura = CDate(RowResult("fha_alta"))
-                    OperacionResultado.FormaPago = IIf(Not IsDBNull(RowResult("FormaDePago").ToString), RowResult("FormaDePago").ToString, ".")
-                    OperacionResultado.CondicionesPago = IIf(Not IsDBNull(RowResult("CondicionesPago").ToString), RowResult("CondicionesPago").ToString, ".")
-                    OperacionResultado.MotivoDescuento = IIf(Not IsDBNull(RowResult("MotivoDescuento").ToString), RowResult("MotivoDescuento").ToString, ".")
-                    OperacionResultado.MetodoPago = IIf(Not IsDBNull(RowResult("MetodoDePago").ToString), RowResult("MetodoDePago").ToString, ".")
-                    OperacionResultado.NumeroOrden = IIf(Not IsDBNull(RowResult("NoDeOrden").ToString), RowResult("NoDeOrden").ToString, "0")
+                    OperacionResultado.FormaPago = IIf(Not IsDBNull(RowResult("FormaDePago")), RowResult("FormaDePago").ToString, ".")
+                    OperacionResultado.CondicionesPago = IIf(Not IsDBNull(RowResult("CondicionesPago")), RowResult("CondicionesPago").ToString, ".")
+                    OperacionResultado.MotivoDescuento = IIf(Not IsDBNull(RowResult("MotivoDescuento")), RowResult("MotivoDescuento").ToString, ".")
+                    OperacionResultado.MetodoPago = IIf(Not IsDBNull(RowResult("MetodoDePago")), RowResult("MetodoDePago").ToString, ".")
+                    OperacionResultado.NumeroOrden = IIf(Not IsDBNull(RowResult("NoDeOrden")), RowResult("NoDeOrden").ToString, "0")
                     ' ToString turns a DBNull into an empty string, so a missing Moneda becomes ""
                     ' rather than raising an error. The same applies to ClaveCliente, NumCtaPago
                     ' and the original folio fields.
