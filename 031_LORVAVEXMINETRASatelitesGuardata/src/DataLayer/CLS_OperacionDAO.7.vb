@@ -41,11 +41,11 @@ Namespace DataLayer
                         ' The Id comes from the stored row, not from the OperacionInfo argument.
                         _operacion.Id = _datarow("num_doc")
                         _operacion.FechaFactura = _datarow("fha_alta")
-                        _operacion.FormaPago = IIf(Not IsDBNull(_datarow("FormaDePago").ToString), _datarow("FormaDePago").ToString, ".")
-                        _operacion.CondicionesPago = IIf(Not IsDBNull(_datarow("CondicionesPago").ToString), _datarow("CondicionesPago").ToString, ".")
-                        _operacion.MotivoDescuento = IIf(Not IsDBNull(_datarow("MotivoDescuento").ToString), _datarow("MotivoDescuento").ToString, ".")
-                        _operacion.MetodoPago = IIf(Not IsDBNull(_datarow("MetodoDePago").ToString), _datarow("MetodoDePago").ToString, ".")
-                        _operacion.NumeroOrden = IIf(Not IsDBNull(_datarow("NoDeOrden").ToString), _datarow("NoDeOrden").ToString, "0")
+                        _operacion.FormaPago = IIf(Not IsDBNull(_datarow("FormaDePago")), _datarow("FormaDePago").ToString, ".")
+                        _operacion.CondicionesPago = IIf(Not IsDBNull(_datarow("CondicionesPago")), _datarow("CondicionesPago").ToString, ".")
+                        _operacion.MotivoDescuento = IIf(Not IsDBNull(_datarow("MotivoDescuento")), _datarow("MotivoDescuento").ToString, ".")
+                        _operacion.MetodoPago = IIf(Not IsDBNull(_datarow("MetodoDePago")), _datarow("MetodoDePago").ToString, ".")
+                        _operacion.NumeroOrden = IIf(Not IsDBNull(_datarow("NoDeOrden")), _datarow("NoDeOrden").ToString, "0")
                         ' DBNull.ToString gives an empty string, so a null currency becomes "" and
                         ' surrounding spaces are removed.
                         _operacion.Moneda = _datarow("Moneda").ToString.Trim
@@ -263,7 +263,7 @@ Namespace DataLayer
                         If Not IsDBNull(_datarow("Observaciones12")) Then _operacion.Observaciones12 = _datarow("Observaciones12")
                         If Not IsDBNull(_datarow("Observaciones13")) Then _operacion.Observaciones13 = _datarow("Observaciones13")
                         If Not IsDBNull(_datarow("Observaciones14")) Then _operacion.Observaciones14 = _datarow("Observaciones14")
-                        If Not IsDBNull(_datarow("Observaciones15")) Then _operacion.Observaciones14 = _datarow("Observaciones15")
+                        If Not IsDBNull(_datarow("Observaciones15")) Then _operacion.Observaciones15 = _datarow("Observaciones15")
 
                         ' Only a stored value of 1 marks the document as cancelled; any other
                         ' non-null value gives False, and null leaves the flag unchanged.
