@@ -58,7 +58,7 @@ Partial Public Class CLS_OperacionDAO
                 lObject.Moneda = row("MonedaP").ToString.Trim
                 ' Null amounts load as 0.
                 lObject.Paridad = CDec(IIf(Not IsDBNull(row("TipoCambioP")), row("TipoCambioP"), 0))
-                lObject.Sucursal.Id = CInt(IIf(Not IsDBNull(row("IdSucursal")), row("IdSucursal").ToString, " "))
+                lObject.Sucursal.Id = CInt(IIf(Not IsDBNull(row("IdSucursal")), row("IdSucursal").ToString, 0))
                 lObject.Receptor.RFC = CStr(IIf(Not IsDBNull(row("RFC")), row("RFC").ToString, " "))
                 lObject.Receptor.RazonSocial = CStr(IIf(Not IsDBNull(row("RazonSocial")), row("RazonSocial").ToString, " "))
                 lObject.NumCtaPago = CStr(row("CuentaPago").ToString.Trim)
