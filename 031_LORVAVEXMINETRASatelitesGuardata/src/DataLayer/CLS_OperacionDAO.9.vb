@@ -30,11 +30,11 @@ Namespace DataLayer
                     ' column makes the conversion fail.
                     Operacion.Id = Enc.Item("num_doc")
                     Operacion.FechaFactura = Enc.Item("fha_alta")
-                    Operacion.FormaPago = CType(IIf(Not IsDBNull(Enc.Item("FormaDePago").ToString), Enc.Item("FormaDePago").ToString, "."), String)
-                    Operacion.CondicionesPago = CType(IIf(Not IsDBNull(Enc.Item("CondicionesPago").ToString), Enc.Item("CondicionesPago").ToString, "."), String)
-                    Operacion.MotivoDescuento = CType(IIf(Not IsDBNull(Enc.Item("MotivoDescuento").ToString), Enc.Item("MotivoDescuento").ToString, "."), String)
-                    Operacion.MetodoPago = CType(IIf(Not IsDBNull(Enc.Item("MetodoDePago").ToString), Enc.Item("MetodoDePago").ToString, "."), String)
-                    Operacion.NumeroOrden = CType(IIf(Not IsDBNull(Enc.Item("NoDeOrden").ToString), Enc.Item("NoDeOrden").ToString, "0"), String)
+                    Operacion.FormaPago = CType(IIf(Not IsDBNull(Enc.Item("FormaDePago")), Enc.Item("FormaDePago").ToString, "."), String)
+                    Operacion.CondicionesPago = CType(IIf(Not IsDBNull(Enc.Item("CondicionesPago")), Enc.Item("CondicionesPago").ToString, "."), String)
+                    Operacion.MotivoDescuento = CType(IIf(Not IsDBNull(Enc.Item("MotivoDescuento")), Enc.Item("MotivoDescuento").ToString, "."), String)
+                    Operacion.MetodoPago = CType(IIf(Not IsDBNull(Enc.Item("MetodoDePago")), Enc.Item("MetodoDePago").ToString, "."), String)
+                    Operacion.NumeroOrden = CType(IIf(Not IsDBNull(Enc.Item("NoDeOrden")), Enc.Item("NoDeOrden").ToString, "0"), String)
                     ' Empty currency or the exact text "PESOS" becomes "MXN", and any other value
                     ' is trimmed. The comparison runs on the untrimmed value, so "PESOS " with a
                     ' trailing space comes out as "PESOS" and " USD " comes out as "USD".
