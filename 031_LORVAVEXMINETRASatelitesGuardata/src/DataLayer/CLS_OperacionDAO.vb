@@ -54,11 +54,11 @@ Namespace DataLayer
                     ' also becomes 16.
                     objFieldValuesMaster.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("numIVA", CInt(.TasaIva), eBOOK.DataLayer.ModEnums.FieldType.Decimal))
                     objFieldValuesMaster.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NodeOrden", .NumeroOrden, eBOOK.DataLayer.ModEnums.FieldType.NVarChar))
-                    ' NumeroControl is trimmed before the check, so a Nothing value throws here
-                    ' rather than being skipped. A blank or whitespace-only value leaves the
+                    ' NumeroControl is checked before it is trimmed, so a Nothing value is
+                    ' skipped. A blank or whitespace-only value leaves the
                     ' NoControl column out. Otherwise the trimmed text is stored, for example "
                     ' A12 " is stored as "A12".
-                    If String.IsNullOrEmpty(.NumeroControl.Trim) = False Then
+                    If String.IsNullOrWhiteSpace(.NumeroControl) = False Then
                         objFieldValuesMaster.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NoControl", .NumeroControl.Trim, eBOOK.DataLayer.ModEnums.FieldType.NVarChar))
                     End If
                     objFieldValuesMaster.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NoRemision", .NumeroRemision, eBOOK.DataLayer.ModEnums.FieldType.NVarChar))
