@@ -159,11 +159,12 @@ Public Class CLS_TipoComprobanteDAO
             _Table = SqlHelper.ExecuteDatatable(_Query, Me.ConnectionString)
             If _Table IsNot Nothing AndAlso _Table.Rows.Count > 0 Then
                 ' The description must match the one written by VerifyReciboNEtCFDTypes. If rows
-                ' exist but none matches, rowArray(0) throws IndexOutOfRangeException, which is
-                ' rethrown.
+                ' exist but none matches, Nothing is returned.
                 Dim rowArray As DataRow() = _Table.Select("TypeDescription = 'RECIBOS DE NOMINA'")
-                Dim drInstallmentType As DataRow = rowArray(0)
-                _TipoComprobante = GetTipoComprobante(drInstallmentType)
+                If rowArray.Length > 0 Then
+                    Dim drInstallmentType As DataRow = rowArray(0)
+                    _TipoComprobante = GetTipoComprobante(drInstallmentType)
+                End If
             End If
             Return _TipoComprobante
         Catch ex As Exception
@@ -434,12 +435,12 @@ Public Class CLS_TipoComprobanteDAO
                 Dim sql As New StringBuilder("num_doc > 0 ")
                 With TipoComprobante
                     ' Only fields that differ from a fresh CLS_TipoComprobanteInfo become filters,
-                    ' so a field set to its default value cannot be searched on. Any direction
-                    ' other than FacturasEmitidas is filtered as 1. For example, FacturasRecibidas
-                    ' with Descripcion "PAGOS" gives "num_doc > 0  and CFDDirection = 1 and
-                    ' TypeDescription = 'PAGOS'".
+                    ' so a field set to its default value cannot be searched on. The direction is
+                    ' filtered by its enum value, as Insert stores it. For example, FacturasRecibidas
+                    ' with Descripcion "PAGOS" gives "num_doc > 0  and CFDDirection = n and
+                    ' TypeDescription = 'PAGOS'", where n is the enum value.
                     If .CFDDirection <> defaultTipoComprobante.CFDDirection Then
-                        sql.Append(String.Format(" and {0} = {1}", "CFDDirection", IIf(.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas, 0, 1)))
+                        sql.Append(String.Format(" and {0} = {1}", "CFDDirection", Convert.ToInt32(.CFDDirection)))
                     End If
                     ' The comparison ignores case, so a description that differs from the default
                     ' only in letter case adds no filter.
