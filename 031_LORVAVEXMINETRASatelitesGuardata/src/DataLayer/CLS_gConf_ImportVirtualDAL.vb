@@ -404,6 +404,7 @@ Public Class CLS_gConf_ImportVirtualDAL
                 sqlIM = "DECLARE @primeraAct int" & vbCrLf
                 sqlIM += "DECLARE @Actualizados int" & vbCrLf
                 sqlIM += "Declare @SegActualizados int" & vbCrLf
+                sqlIM += "DECLARE @UltEnc int" & vbCrLf
                 sqlIM += String.Format("SELECT @primeraAct = COUNT(UUID) FROM dbENC{0}", BookidDestino) & vbCrLf
                 sqlIM += String.Format("SELECT {0} into #IMP_V_GM from dbENCV{1} where 1>2", Camposorigen, BookID_Origen) & vbCrLf
                 sqlIM += "INSERT #IMP_V_GM " & vbCrLf
@@ -416,11 +417,12 @@ Public Class CLS_gConf_ImportVirtualDAL
                 sqlIM += "IF (@primeraAct>0) BEGIN" & vbCrLf
                 sqlIM += String.Format("    UPDATE {0} ", NombreBookDestino) & vbCrLf
                 sqlIM += String.Format("    {0} ", GetUpdateCamposDetino(ID_Conf, NombreBookDestino)) & vbCrLf
+                sqlIM += String.Format("    SELECT @UltEnc = ISNULL(MAX(CVE_ENC), 0) FROM {0}", NombreBookDestino) & vbCrLf
                 sqlIM += String.Format("    INSERT {0} ({1})  ", NombreBookDestino, GetCamposDetino(ID_Conf)) & vbCrLf
                 sqlIM += String.Format("    SELECT {0} FROM #IMP_V_GM V where V.UUID not in  (select UUID from {1})", GetCamposOrigenInsertUpdate2(ID_Conf), NombreBookDestino) & vbCrLf
 
                 sqlIM += "    SET @Actualizados = @@RowCount" & vbCrLf
-                sqlIM += String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' ", NombreBookDestino, BookidDestino, Replace(PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
+                sqlIM += String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' WHERE CVE_ENC > @UltEnc ", NombreBookDestino, BookidDestino, Replace(PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
                 sqlIM += String.Format("    UPDATE dbCONF_BLOQ SET FOL_ACT = (FOL_ACT+ @Actualizados) WHERE CVE_BLOQ = {0}", BookidDestino) & vbCrLf
 
                 sqlIM = sqlIM & ""
@@ -428,10 +430,11 @@ Public Class CLS_gConf_ImportVirtualDAL
                 sqlIM = sqlIM & ""
 
                 sqlIM += "END ELSE BEGIN" & vbCrLf
+                sqlIM += String.Format("    SELECT @UltEnc = ISNULL(MAX(CVE_ENC), 0) FROM {0}", NombreBookDestino) & vbCrLf
                 sqlIM += String.Format("    INSERT {0} ({1})  ", NombreBookDestino, GetCamposDetino(ID_Conf)) & vbCrLf
                 sqlIM += String.Format("    SELECT {0} FROM #IMP_V_GM V where V.UUID not in  (select UUID from dbENC{1})", GetCamposOrigenInsertUpdate2(ID_Conf), BookidDestino) & vbCrLf
                 sqlIM += "    SET @Actualizados = @@RowCount" & vbCrLf
-                sqlIM += String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' ", NombreBookDestino, BookidDestino, Replace(PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
+                sqlIM += String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' WHERE CVE_ENC > @UltEnc ", NombreBookDestino, BookidDestino, Replace(PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
                 sqlIM += String.Format("    UPDATE dbCONF_BLOQ SET FOL_ACT =  @Actualizados WHERE CVE_BLOQ = {0}", BookidDestino) & vbCrLf
 
                 sqlIM = sqlIM & ""
@@ -552,7 +555,6 @@ Public Class CLS_gConf_ImportVirtualDAL
                     drFila("Destination_Field").ToString = Campos.MontoPago Or
                     drFila("Destination_Field").ToString = Campos.PolizaGenerada Or
                     drFila("Destination_Field").ToString = Campos.IdPDF Or
-                    drFila("Destination_Field").ToString = Campos.Año Or
                     drFila("Destination_Field").ToString = Campos.IsValid Or
                     drFila("Destination_Field").ToString = Campos.CanceladoContabilizado Or
                     drFila("Destination_Field").ToString = Campos.Sucursal Then
@@ -567,7 +569,6 @@ Public Class CLS_gConf_ImportVirtualDAL
                     drFila("Destination_Field").ToString = Campos.Serie Or
                     drFila("Destination_Field").ToString = Campos.uuid Or
                     drFila("Destination_Field").ToString = Campos.XML Or
-                    drFila("Destination_Field").ToString = Campos.Mes Or
                     drFila("Destination_Field").ToString = Campos.Moneda Or
                     drFila("Destination_Field").ToString = Campos.Informacion Or
                     drFila("Destination_Field").ToString = Campos.ClaveNomina Or
@@ -598,17 +599,18 @@ Public Class CLS_gConf_ImportVirtualDAL
                     valor &= " WHEN MONTH (CONVERT(VARCHAR(19),V.[" & CampoFECHA & "], 120))=12 THEN 'Diciembre' "
                     valor &= " END,"
                 ElseIf drFila("Destination_Field").ToString = Campos.AgrupacionId Then
+                    dr = dt.Select(String.Format("Destination_Field='{0}'", Campos.Origen))
                     valor &= " (SELECT TOP 1 NUM_DOC from " & NombreBookAgrupaciones & " WHERE ORIGEN=CASE "
-                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'PROVEEDOR' THEN 'Proveedores' ", EscaparIdentificador(drFila("Origin_Field")))
-                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'CLIENTE'   THEN 'Clientes' ", EscaparIdentificador(drFila("Origin_Field")))
-                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'ACREEDOR'  THEN 'Proveedores' ", EscaparIdentificador(drFila("Origin_Field")))
+                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'PROVEEDOR' THEN 'Proveedores' ", EscaparIdentificador(dr(0)("Origin_Field")))
+                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'CLIENTE'   THEN 'Clientes' ", EscaparIdentificador(dr(0)("Origin_Field")))
+                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'ACREEDOR'  THEN 'Proveedores' ", EscaparIdentificador(dr(0)("Origin_Field")))
                     valor &= String.Format(" END ") & vbCrLf
                     valor &= String.Format(" AND TipoComprobante=CASE ")
                     dr = dt.Select(String.Format("Destination_Field='{0}'", Campos.TipoComprobante))
-                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'I' THEN 'ingreso' ", EscaparIdentificador(drFila("Origin_Field")))
-                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'E' THEN 'egreso' ", EscaparIdentificador(drFila("Origin_Field")))
-                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'P' THEN 'pago' ", EscaparIdentificador(drFila("Origin_Field")))
-                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'T' THEN 'traslado' ", EscaparIdentificador(drFila("Origin_Field")))
+                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'I' THEN 'ingreso' ", EscaparIdentificador(dr(0)("Origin_Field")))
+                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'E' THEN 'egreso' ", EscaparIdentificador(dr(0)("Origin_Field")))
+                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'P' THEN 'pago' ", EscaparIdentificador(dr(0)("Origin_Field")))
+                    valor &= String.Format(vbTab & "WHEN V.[{0}] = 'T' THEN 'traslado' ", EscaparIdentificador(dr(0)("Origin_Field")))
                     valor &= String.Format(" END AND Nombre ='Sin clasificar'),")
                 ElseIf drFila("Destination_Field").ToString = Campos.Cancelado Then
                     valor = valor & String.Format(" CASE WHEN V.[{0}]='VIGENTE' THEN 0 WHEN V.[{0}]='CANCELADO' THEN 1 ELSE 0 END,", EscaparIdentificador(drFila("Origin_Field")))
@@ -893,11 +895,12 @@ Public Class CLS_gConf_ImportVirtualDAL
             For Each drFila As DataRow In dt.Rows
                 If drFila("Destination_Field") = Me.CampoErrores Then
                     dr = dt.Select(String.Format("Destination_Field='{0}'", Campos.uuid))
+                    query &= String.Format("SELECT @UltEnc = ISNULL(MAX(CVE_ENC), 0) FROM {0}", NombreBook) & vbCrLf
                     query &= String.Format("INSERT {0} ([UUID],[Observaciones1])  ", NombreBook) & vbCrLf
                     query &= String.Format("SELECT V.[{0}],V.[{1}] FROM #IMP_V_GM  V where  V.[{1}]<>'ACEPTADA' and  V.[{1}]<>'VIGENTE'", EscaparIdentificador(dr(0)("Origin_Field")), EscaparIdentificador(drFila("Origin_Field")), NombreBook) & vbCrLf
                     query &= "SET @SegActualizados = @@RowCount" & vbCrLf
-                    query &= String.Format("UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}'", NombreBook, BookId, Replace(PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
-                    query &= String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT =  @SegActualizados WHERE CVE_BLOQ = {0}", BookId) & vbCrLf
+                    query &= String.Format("UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' WHERE CVE_ENC > @UltEnc", NombreBook, BookId, Replace(PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
+                    query &= String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT = (FOL_ACT + @SegActualizados) WHERE CVE_BLOQ = {0}", BookId) & vbCrLf
                 End If
             Next
 
