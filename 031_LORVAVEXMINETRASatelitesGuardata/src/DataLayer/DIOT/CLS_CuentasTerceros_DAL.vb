@@ -223,9 +223,9 @@ Namespace DataLayer.DIOT
 
         Public Function Delete(origen As String) As Integer
             ' Nothing becomes an empty string, and single quotes are doubled before the value goes
-            ' into the literal. This negates NUM_DOC for every row of that origin, including rows
-            ' already negative.
-            Dim sql As String = String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE ORIGEN = '{1}'; SELECT @@RowCount ", HeaderTableName, If(origen, String.Empty).Replace("'", "''"))
+            ' into the literal. This negates NUM_DOC for every live row of that origin; rows
+            ' already negative are left as they are.
+            Dim sql As String = String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE ORIGEN = '{1}' AND NUM_DOC > 0; SELECT @@RowCount ", HeaderTableName, If(origen, String.Empty).Replace("'", "''"))
             Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(sql, ConnectionString)
         End Function
 
@@ -256,8 +256,8 @@ Namespace DataLayer.DIOT
 
                         strSQL.AppendLine(String.Format("FROM {0} DET ", MaestraDAL.GetDetailTableName("Aud_CatalogoCuenta")))
                         ' Only the detail rows of one catalog document are joined. That document
-                        ' is the first when sorted by ANIOSAT ascending, then MESSAT descending.
-                        strSQL.AppendLine(String.Format("INNER JOIN (SELECT TOP 1 NUM_DOC FROM {0} ORDER BY ANIOSAT, MESSAT DESC) ENC ON ENC.NUM_DOC = DET.NUM_DOC", MaestraDAL.GetHeaderTableName("Aud_CatalogoCuenta")))
+                        ' is the first when sorted by ANIOSAT descending, then MESSAT descending.
+                        strSQL.AppendLine(String.Format("INNER JOIN (SELECT TOP 1 NUM_DOC FROM {0} ORDER BY ANIOSAT DESC, MESSAT DESC) ENC ON ENC.NUM_DOC = DET.NUM_DOC", MaestraDAL.GetHeaderTableName("Aud_CatalogoCuenta")))
 
                         strSQL.AppendLine(String.Format("INNER JOIN {0} CUENTA ON CUENTA.NUMEROCUENTA = DET.NUMCTA ", HeaderTableName))
                         strSQL.AppendLine(String.Format("WHERE CUENTA.NUM_DOC > 0 AND CUENTA.ORIGEN = '{0}' ", origen))
