@@ -191,13 +191,17 @@ Public Class CLS_DatosGenerales_DAL
                     If Not IsDBNull(Row.Item("FechaPagoReal")) Then
                         .FechaPagoReal = Row.Item("FechaPagoReal")
                     End If
+                    If Row.Table.Columns.Contains("NUM_DOC") AndAlso Not IsDBNull(Row.Item("NUM_DOC")) Then
+                        .Id = Row.Item("NUM_DOC")
+                    End If
 
 
                 End With
 
             End If
 
-            ' The entity has no Id set here, because the mapping above never reads NUM_DOC.
+            ' The entity's Id is taken from NUM_DOC in the mapping above when the row holds it; a
+            ' row read from an import file has no NUM_DOC and leaves Id at 0.
             Return tmpEntidad
 
         Catch ex As Exception
