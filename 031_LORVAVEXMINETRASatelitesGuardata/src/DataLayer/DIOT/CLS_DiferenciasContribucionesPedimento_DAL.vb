@@ -58,6 +58,7 @@ Namespace DataLayer.DIOT
 				Dim ReturnInfo As New CLS_DiferenciasContribucionesPedimento_Info
 				If Row IsNot Nothing Then
 					With ReturnInfo
+						If Row.Table.Columns.Contains("NUM_DOC") AndAlso Not IsDBNull(Row.Item("NUM_DOC")) Then .Id = Row.Item("NUM_DOC")
 						If Not IsDBNull(Row.Item("Clave")) Then .Clave = Row.Item("Clave")
 						If Not IsDBNull(Row.Item("Patente")) Then .Patente = Row.Item("Patente")
 						If Not IsDBNull(Row.Item("Pedimento")) Then .Pedimento = Row.Item("Pedimento")
