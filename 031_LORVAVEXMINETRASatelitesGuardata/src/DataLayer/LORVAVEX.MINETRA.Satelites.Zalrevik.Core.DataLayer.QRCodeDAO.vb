@@ -37,7 +37,7 @@ Namespace DataLayer
                     ' The delete and the counter update go in one batch, but no transaction wraps
                     ' them.
                     .AppendLine(String.Format("Delete from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", HeaderTableName, ComprobanteInfo.Id, ComprobanteInfo.ComprobanteBookId))
-                    .AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' ")
+                    .AppendLine(String.Format("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' and not exists(select num_doc from {0} where num_doc = dbconf_bloq.Fol_Act - 1) ", HeaderTableName))
                 End With
                 SqlHelper.ExecuteNonQuery(strSQL.ToString, Me.ConnectionString)
                 Return 1
@@ -54,7 +54,7 @@ Namespace DataLayer
                 Dim strSQL As New System.Text.StringBuilder
                 With strSQL
                     .AppendLine(String.Format("Delete from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", HeaderTableName, Id, BookId))
-                    .AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' ")
+                    .AppendLine(String.Format("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' and not exists(select num_doc from {0} where num_doc = dbconf_bloq.Fol_Act - 1) ", HeaderTableName))
                 End With
                 SqlHelper.ExecuteNonQuery(strSQL.ToString, Me.ConnectionString)
                 Return 1
@@ -78,10 +78,11 @@ Namespace DataLayer
                     Dim ParsedId As Integer
                     If Integer.TryParse(IdText.Trim, ParsedId) Then IdList.Add(ParsedId.ToString)
                 Next
+                If IdList.Count = 0 Then Return 1
                 Dim strSQL As New System.Text.StringBuilder
                 With strSQL
                     .AppendLine(String.Format("Delete from {0} where ComprobanteId in ({1}) and comprobanteBookId = {2} ;", HeaderTableName, String.Join(",", IdList), BookId))
-                    .AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' ")
+                    .AppendLine(String.Format("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' and not exists(select num_doc from {0} where num_doc = dbconf_bloq.Fol_Act - 1) ", HeaderTableName))
                 End With
                 SqlHelper.ExecuteNonQuery(strSQL.ToString, Me.ConnectionString)
                 Return 1
@@ -114,10 +115,11 @@ Namespace DataLayer
                     With QRCodeSQL
                         .AppendLine("declare @NextFolio int;")
                         .AppendLine("declare @Cve_bloq int;")
+                        .AppendLine("set xact_abort on;")
                         .AppendLine("begin tran")
                         ' The folio is read, used and advanced inside one transaction. Only a
                         ' counter row with estatus 'A' is used.
-                        .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq where des_bloq = '{0}' and estatus = 'A';", BookName))
+                        .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq with (updlock, holdlock) where des_bloq = '{0}' and estatus = 'A';", BookName))
                         .AppendLine("if @@error > 0 rollback tran;")
                         .AppendLine(String.Format("insert into {0} (Cve_bloq, Num_doc, Fha_alta, Usuario, {1}, {2}, {3}, {4}) values (@Cve_bloq, @NextFolio, getdate(), @Usuario, @ComprobanteBookId, @ComprobanteId, @Direction, @QRCode)", HeaderTableName, "ComprobanteBookId", "ComprobanteId", "Direction", "QRCode"))
                         .AppendLine("if @@error > 0 rollback tran;")
