@@ -40,9 +40,9 @@ Namespace EntityObjects.DIOT
 
                 Dim serializer = New XmlSerializer(GetType(CLS_ConfigDIOT_Info))
                 ' File.Create truncates an existing file before writing.
-                Dim stream As Stream = File.Create(path)
-                serializer.Serialize(stream, configInfo)
-                stream.Close()
+                Using stream As Stream = File.Create(path)
+                    serializer.Serialize(stream, configInfo)
+                End Using
                 Return True
             Catch ex As Exception
                 Throw New Exception(String.Format("Deserialize: {0}", ex.Message))
