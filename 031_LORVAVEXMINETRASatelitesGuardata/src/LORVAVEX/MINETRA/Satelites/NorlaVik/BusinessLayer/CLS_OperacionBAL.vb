@@ -129,7 +129,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.NorlaVik.BusinessLayer
             Try
                 ' This replaces the shared DAO field, and every later call on this object uses the
                 ' new instance and its connection string.
-                Me.m_OperacionDAO = New CLS_OperacionDAO
+                Me.m_OperacionDAO = New CLS_OperacionDAO With {.ConnectionString = ConnectionString}
 
                 Dim OperacionInfo As New CLS_OperacionInfo
                 OperacionInfo.Id = OperationId
@@ -159,7 +159,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.NorlaVik.BusinessLayer
 
         Public Function GetLastOperacion(ByVal serie As String) As Integer
             Try
-                Me.m_OperacionDAO = New CLS_OperacionDAO
+                Me.m_OperacionDAO = New CLS_OperacionDAO With {.ConnectionString = ConnectionString}
                 Return Me.m_OperacionDAO.GetLastOperacion(serie)
             Catch ex As Exception
                 Throw ex
