@@ -155,6 +155,14 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
             End Try
         End Function
 
+        Private Shared Function SoloDigitos(ByVal valor As String) As Boolean
+            If valor Is Nothing Then Return True
+            For Each c As Char In valor
+                If Not Char.IsDigit(c) Then Return False
+            Next
+            Return True
+        End Function
+
 #End Region
 
 
@@ -178,7 +186,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                 End If
                 Return pag
             Catch ex As Exception
-
+                Throw ex
             End Try
 
         End Function
@@ -223,10 +231,13 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                 If Not String.IsNullOrEmpty(tblPagoMaestro) Then
                     Dim query As String = String.Format("Select CuentaPago from {0} where NUM_DOC = {1}", tblPagoMaestro, ID)
                     Dim dt As DataTable = ExecuteDatatable(query, Nothing, Nothing)
-                    Dim dr As DataRow = dt.Rows(0)
-                    result = dr("CuentaPago")
+                    If dt IsNot Nothing AndAlso dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0)("CuentaPago")) Then
+                        Dim dr As DataRow = dt.Rows(0)
+                        result = dr("CuentaPago")
+                    End If
                 End If
             Catch ex As Exception
+                Throw ex
             End Try
             Return result
         End Function
@@ -249,6 +260,8 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     Dim tblEncFactura As String = cls.GetHeaderTableName(tblFact_Cabecera)
                     Dim sql As New StringBuilder
                     With sql
+                        .AppendLine("SET XACT_ABORT ON")
+                        .AppendLine("BEGIN TRANSACTION")
                         .AppendLine($"DECLARE @ComprobanteId AS int = (SELECT ComprobanteId FROM {tblPagoMaestro} WHERE NUM_DOC = {ID})")
                         .AppendLine($"DECLARE @FolioNumber AS int = (SELECT top 1 FolioNumber FROM {tblEncFactura} M INNER JOIN {tblPagoMaestro} PA ON M.NUM_DOC = PA.ComprobanteId WHERE M.NUM_DOC = @ComprobanteId)")
                         .AppendLine($"UPDATE {tblPagoMaestro} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {ID}")
@@ -256,6 +269,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                         .AppendLine($"UPDATE M SET M.NUM_DOC = (M.NUM_DOC * -1) FROM {tblEncFactura} M INNER JOIN {tblPagoMaestro} PA ON M.NUM_DOC = PA.ComprobanteId WHERE M.NUM_DOC = @ComprobanteId")
                         .AppendLine($"UPDATE PF SET PF.NUM_DOC = (PF.NUM_DOC * -1) FROM {tblPolizaFactura} PF INNER JOIN {tblEncFactura} M ON PF.FolioNumber = M.FolioNumber WHERE PF.FolioNumber = @FolioNumber")
                         .AppendLine($"UPDATE EP SET EP.NUM_DOC = (EP.NUM_DOC * -1) FROM {tblEPoliza} EP INNER JOIN {tblPolizaFactura} PF ON EP.FolioPoliza = PF.cxcFolioPoliza WHERE PF.FolioNumber = @FolioNumber")
+                        .AppendLine("COMMIT TRANSACTION")
                     End With
                     SqlHelper.ExecuteNonQuery(sql.ToString, ConnectionString)
                     result = 1
@@ -308,8 +322,8 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     Dim q_tabenc As String = String.Format("select tab_enc from dbMaestra where cve_bloq = (select ComprobanteBookId from {0} where num_doc = '{1}')", tblPagoMaestro, Replace(Num_Doc, "'", "''"))
                     Dim dt_tabenc As DataTable = ExecuteDatatable(q_tabenc, Nothing, Nothing)
                     If dt_tabenc IsNot Nothing AndAlso dt_tabenc.Rows.Count > 0 AndAlso Not IsDBNull(dt_tabenc.Rows(0).Item("tab_enc")) Then
-                        result = dt_tabenc.Rows(0)
-                        Dim tblEncFact As String = IIf(Not String.IsNullOrEmpty(result("tab_enc")), result("tab_enc"), 0)
+                        Dim rowTabEnc As DataRow = dt_tabenc.Rows(0)
+                        Dim tblEncFact As String = IIf(Not String.IsNullOrEmpty(rowTabEnc("tab_enc")), rowTabEnc("tab_enc"), 0)
                         Dim q As String = String.Format("select CFDXML from {0} where UUID = '{1}'", tblEncFact, Replace(UUID, "'", "''"))
                         Dim dt As DataTable = ExecuteDatatable(q, Nothing, Nothing)
                         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 AndAlso Not IsDBNull(dt.Rows(0).Item("CFDXML")) Then
@@ -494,7 +508,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     Try
                         dt = ExecuteDatatable(strSqlQry, Nothing, Nothing)
                     Catch ex As Exception
-                        dt = Nothing
+                        Throw ex
                     End Try
                     If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                         _Dt.Columns.Add("idPago", Type.GetType("System.String"))
@@ -1376,7 +1390,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                 End With
                 resp = sql.ToString
             Catch ex As Exception
-
+                Throw ex
             End Try
             Return resp
         End Function
@@ -1474,6 +1488,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
 
         Public Function GetStoredProcedurePagAntZalrevik(ByVal Anio As String, ByVal Mes As String, ByVal RFCEMISOR As String) As DataTable
             Try
+                If Not SoloDigitos(Anio) OrElse Not SoloDigitos(Mes) Then Throw New ArgumentException("Año o mes no válido")
                 If RFCEMISOR.Length > 10 Then
                     MessageBox.Show("Exportando pagos Recibidos")
                     Dim dt As DataTable
