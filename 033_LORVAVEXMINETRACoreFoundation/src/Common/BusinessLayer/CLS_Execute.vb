@@ -42,7 +42,7 @@ Public Class CLS_Execute
                 [GLOBAL].CONFIG.CLAVE_SISTEMA = "Minetra"
             End If
             ' The connection is checked before the user lookup, which reads the Pass database.
-            If Not DataAccess.SqlHelper.VerifyDatabaseConnection([GLOBAL].CONFIG.SystemConnectionString) Then
+            If Not DataAccess.SqlHelper.VerifyDatabaseConnection([GLOBAL].CONFIG.SystemConnectionString) OrElse Not DataAccess.SqlHelper.VerifyDatabaseConnection([GLOBAL].CONFIG.PassConnectionString) Then
                 Return String.Format("No fue posible conectarse con los datos de conexion: {0}", [GLOBAL].CONFIG.ProjectName)
             Else
                 If Parameters.Length > 1 Then
@@ -201,9 +201,9 @@ Public Class CLS_Execute
                         Dim ProjectInfo = proxy.GetProject(Convert.ToInt32(idproject))
                         If ProjectInfo Is Nothing Then
                             MessageBox.Show(String.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", idproject))
-                            ' Environment.Exit(0) ends the whole process with code 0, and no
-                            ' response is returned to the caller.
-                            Environment.Exit(0)
+                            ' The exception reaches ExecuteOption, which returns a failed
+                            ' response to the caller.
+                            Throw New Exception(String.Format("No fue posible encontrar al proyecto [{0}] especificado en el Projects.sys", idproject))
                         Else
                             ProjectSource = New CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo
                             ProjectSource.EstuderDatabase = ProjectInfo.EstuderDatabsase
@@ -251,10 +251,10 @@ Public Class CLS_Execute
                 ' This system key differs from the one Login sets when it first loads the
                 ' configuration.
                 [GLOBAL].CONFIG.CLAVE_SISTEMA = "AuditaNet"
-                ' An unreachable project database also ends the process with code 0.
+                ' An unreachable project database also produces a failed response.
                 If Not DataAccess.SqlHelper.VerifyDatabaseConnection([GLOBAL].CONFIG.SystemConnectionString) Then
                     MessageBox.Show(String.Format("No fue posible contectarse al proyecto especificado: {0}", idproject))
-                    Environment.Exit(0)
+                    Throw New Exception(String.Format("No fue posible contectarse al proyecto especificado: {0}", idproject))
                 End If
             End If
         End If
