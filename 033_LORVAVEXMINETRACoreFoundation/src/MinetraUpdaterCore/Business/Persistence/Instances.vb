@@ -91,8 +91,8 @@ Public Class Instances
     End Function
 
     ''' <summary>
-    ''' True when any access rule includes all Write bits, whatever its identity and whether it
-    ''' allows or denies. A missing folder or an unreadable ACL gives False.
+    ''' True when an allow rule for the current user or one of its groups includes all Write bits
+    ''' and no deny rule for them touches Write. A missing folder or an unreadable ACL gives False.
     ''' </summary>
     Public Shared Function WriteAccess(directoryPath As String) As Boolean
 
@@ -103,15 +103,25 @@ Public Class Instances
         Try
             Dim dirInfo As New DirectoryInfo(directoryPath)
             Dim acl As DirectorySecurity = dirInfo.GetAccessControl()
-            Dim rules As AuthorizationRuleCollection = acl.GetAccessRules(True, True, GetType(NTAccount))
+            Dim rules As AuthorizationRuleCollection = acl.GetAccessRules(True, True, GetType(SecurityIdentifier))
+            Dim allowed As Boolean = False
 
-            For Each rule As FileSystemAccessRule In rules
-                If (rule.FileSystemRights And FileSystemRights.Write) = FileSystemRights.Write Then
-                    Return True
-                End If
-            Next
+            Using identity As WindowsIdentity = WindowsIdentity.GetCurrent()
+                For Each rule As FileSystemAccessRule In rules
+                    If (rule.FileSystemRights And FileSystemRights.Write) = 0 Then Continue For
+                    Dim applies As Boolean = (identity.User IsNot Nothing AndAlso identity.User.Equals(rule.IdentityReference)) OrElse
+                        (identity.Groups IsNot Nothing AndAlso identity.Groups.Contains(rule.IdentityReference))
+                    If Not applies Then Continue For
+                    If rule.AccessControlType = AccessControlType.Deny Then
+                        Return False
+                    End If
+                    If (rule.FileSystemRights And FileSystemRights.Write) = FileSystemRights.Write Then
+                        allowed = True
+                    End If
+                Next
+            End Using
 
-            Return False
+            Return allowed
         Catch ex As Exception
             Return False
         End Try
