@@ -32,7 +32,10 @@ Public Class CheckUpdateProductsFile
                 Try
                     ' A failed download is only logged, and the read below then uses whatever copy
                     ' is already on disk.
-                    WC.DownloadFile(UrlFile, FileFullName)
+                    Dim tempFile As String = FileFullName & ".tmp"
+                    WC.DownloadFile(UrlFile, tempFile)
+                    IO.File.Copy(tempFile, FileFullName, True)
+                    IO.File.Delete(tempFile)
                 Catch ex As Exception
                     Logs.FileLog.Save($"Download Productos: {ex.Message} | {UrlFile} | {FileFullName}")
                 End Try
@@ -77,7 +80,10 @@ Public Class CheckUpdateProductsFile
 
         Using WC As New WebClient
             Try
-                WC.DownloadFile(UrlFile, FileFullName)
+                Dim tempFile As String = FileFullName & ".tmp"
+                WC.DownloadFile(UrlFile, tempFile)
+                IO.File.Copy(tempFile, FileFullName, True)
+                IO.File.Delete(tempFile)
             Catch ex As Exception
                 Logs.FileLog.Save($"Download Productos: {ex.Message} | {UrlFile} | {FileFullName}")
             End Try
@@ -106,7 +112,10 @@ Public Class CheckUpdateProductsFile
 
         Using WC As New WebClient
             Try
-                WC.DownloadFile(UrlFile, FileFullName)
+                Dim tempFile As String = FileFullName & ".tmp"
+                WC.DownloadFile(UrlFile, tempFile)
+                IO.File.Copy(tempFile, FileFullName, True)
+                IO.File.Delete(tempFile)
             Catch ex As Exception
                 Logs.FileLog.Save($"Download Productos: {ex.Message} | {UrlFile} | {FileFullName}")
             End Try
