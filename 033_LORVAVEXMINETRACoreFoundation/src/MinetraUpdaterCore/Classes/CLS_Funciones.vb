@@ -26,8 +26,9 @@ Public Class CLS_Funciones
                     es.Executables = product.Executables
                     ' GetProduct downloads the catalog again for each match and looks it up by
                     ' FileDescription and version. If no catalog entry has that pair, it returns
-                    ' Nothing and this line throws.
-                    es.Files = ProdFile.GetProduct(es).Files
+                    ' Nothing and Files is left unset.
+                    Dim catalogProduct = ProdFile.GetProduct(es)
+                    If catalogProduct IsNot Nothing Then es.Files = catalogProduct.Files
                     lstModules.Add(es)
                 End If
             Next
