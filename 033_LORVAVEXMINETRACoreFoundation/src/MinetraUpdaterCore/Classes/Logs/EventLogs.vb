@@ -9,13 +9,14 @@ Public Class EventLogs
         Dim sSource As String = "Properties.Resources.EventSourceName"
 
         If Not EventLog.SourceExists(sSource) Then
-            EventLog.CreateEventSource(sSource, sSource)
+            EventLog.CreateEventSource(sSource, "Properties.Resources.EventRegisterName")
         End If
 
-        Dim windowsEventLog As New EventLog("Properties.Resources.EventRegisterName")
+        Using windowsEventLog As New EventLog("Properties.Resources.EventRegisterName")
         windowsEventLog.Source = "Properties.Resources.EventSourceName"
         windowsEventLog.Log = "Properties.Resources.EventRegisterName"
         windowsEventLog.WriteEntry(msg, EntryType)
+        End Using
     Catch ex As Exception
         FileLog.Save(String.Format("Error al escribir en registro de eventos de windows. {0} | {1}", ex.Message, EntryType))
     End Try
