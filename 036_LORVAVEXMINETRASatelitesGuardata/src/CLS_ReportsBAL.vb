@@ -153,7 +153,7 @@ Public Class CLS_ReportsBAL
         Catch ex As Exception
             ' Unlike the other wrappers, this one names ex.TargetSite, the method where the
             ' exception was raised. That method may sit inside the data layer rather than here.
-            Throw New Exception(String.Format(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message)))
+            Throw New Exception(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message))
         End Try
         Return reportId
     End Function
