@@ -33,7 +33,7 @@ Namespace BusinessLayer.AssemblyStructures
 
         ''' <summary>
         ''' Runs every setup step in a fixed order. Any exception stops the later steps and is
-        ''' rethrown with the type name as a prefix. Ribbon errors and ValInterna errors do not stop
+        ''' rethrown with the type name as a prefix. Ribbon errors do not stop
         ''' the run.
         ''' </summary>
         Public Overrides Function ExecuteAssemblyBookStructure() As Integer
@@ -631,7 +631,7 @@ Namespace BusinessLayer.AssemblyStructures
 
         ''' <summary>
         ''' Builds and registers the "ValInterna" stored procedure that validates one received
-        ''' document. Any failure in here is ignored, so setup continues without it. Until a
+        ''' document. Any failure in here is rethrown, so setup reports it. Until a
         ''' procedure named "MetodoDePago" is saved, every run tries again.
         ''' </summary>
         Private Sub ValInterna()
@@ -716,7 +716,7 @@ Namespace BusinessLayer.AssemblyStructures
                     ' The concept sum passes if, after rounding to two decimals, it equals the
                     ' Subtotal or differs from it by 0.01. If Subtotal or the concepts are
                     ' missing, the comparisons are NULL and the ELSE branch flags the document.
-                    Script = Script + "IF (ROUND(@SUM,2) = ROUND(@SUB,2)) OR (ROUND(@SUM,2) = (ROUND(@SUB,2) + 0.01)) OR (ROUND(@SUM,2) = (ROUND(@SUB,2) - 0.01)) BEGIN SET @VAL = @VAL END ELSE BEGIN UPDATE " + eFact_ReceivedCFD + " SET MENSAJE = MENSAJE + ' LA SUMA DE CONCEPTOS ES DIFERENTE AL SUBTOTAL.' WHERE NUM_DOC = @NUMDOC SET @VAL = 1 END "
+                    Script = Script + "IF (ROUND(@SUM,2) = ROUND(@SUB,2)) OR (ROUND(@SUM,2) = ROUND((ROUND(@SUB,2) + 0.01),2)) OR (ROUND(@SUM,2) = ROUND((ROUND(@SUB,2) - 0.01),2)) BEGIN SET @VAL = @VAL END ELSE BEGIN UPDATE " + eFact_ReceivedCFD + " SET MENSAJE = MENSAJE + ' LA SUMA DE CONCEPTOS ES DIFERENTE AL SUBTOTAL.' WHERE NUM_DOC = @NUMDOC SET @VAL = 1 END "
                     ' Missing taxes, discount or Total count as 0. Example: Subtotal 1000.00,
                     ' transferred taxes 160.00, withheld 0, discount 0 gives 1160.00, which must
                     ' equal Total.
@@ -745,6 +745,9 @@ Namespace BusinessLayer.AssemblyStructures
 
                 End If
             Catch ex As Exception
+                Dim Message As String = String.Format("CLS_ChkValidaNet.ValInterna: {0}", ex.Message)
+                Console.WriteLine(Message)
+                Throw New Exception(Message)
             End Try
         End Sub
 
