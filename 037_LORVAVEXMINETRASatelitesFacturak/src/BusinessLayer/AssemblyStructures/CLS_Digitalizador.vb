@@ -577,6 +577,8 @@ Namespace BusinessLayer.AssemblyStructures
                         .Name = "DIGITAL_Notes"
                         .Description = "Notas de Documentos"
                         .Status = CoreFoundation.eBOOK.EntityObjects.CLS_BookInfo.eStatus.vgActive
+                        .IsForModule = True
+                        .ModuleName = My.Resources.Resources.AssemblyName
                     End With
 
                     '-
