@@ -71,7 +71,7 @@ Partial Public Class CLS_OperacionBAL
                                     .Pais = row("Pais")
                                 End If
                                 If Not IsDBNull(row("Referencia")) Then
-                                    .NoExterior = row("Referencia")
+                                    .Referencia = row("Referencia")
                                 End If
                                 If Not IsDBNull(row("TipoInmueble")) Then
                                     .TipoInmueble = row("TipoInmueble")
