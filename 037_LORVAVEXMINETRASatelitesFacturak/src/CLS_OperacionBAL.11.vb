@@ -311,7 +311,7 @@ Partial Public Class CLS_OperacionBAL
                     End If
                 End If
                 ' Passes the failure to the outer handler, which logs it and wraps it.
-                Throw ex
+                Throw
             End Try
 
         Catch ex As Exception
