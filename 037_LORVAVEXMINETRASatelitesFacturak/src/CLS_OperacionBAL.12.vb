@@ -114,11 +114,11 @@ Partial Public Class CLS_OperacionBAL
 			' </DETAILS> in order the detail block is skipped.
 			id0 = InStr(tempAddenda, "<DETAILS>") - 1
 			' This is one past the 0-based end of "</DETAILS>". With the tag at index 100, ie0 is
-			' 111, so the Remove below also drops the one character after the closing tag.
-			ie0 = InStr(tempAddenda, "</DETAILS>") + 10
-			' With "<DETAILS>" at index 0, is0 is 11, not 9. The two characters after the
-			' 9-character tag (such as a CRLF) are left out of the repeated block.
-			is0 = InStr(tempAddenda, "<DETAILS>") + 10
+			' 110, so the Remove below ends right after the closing tag.
+			ie0 = InStr(tempAddenda, "</DETAILS>") + 9
+			' With "<DETAILS>" at index 0, is0 is 9, the first character after the
+			' 9-character tag, so the repeated block starts right after it.
+			is0 = InStr(tempAddenda, "<DETAILS>") + 8
 			' This is the 0-based start of "</DETAILS>", so the repeated block ends just before
 			' it.
 			ie1 = InStr(tempAddenda, "</DETAILS>") - 1
@@ -140,7 +140,7 @@ Partial Public Class CLS_OperacionBAL
 				detailTemp += detailAux
 			Next
 
-			' The section from the opening tag through one character past the closing tag is
+			' The section from the opening tag through the closing tag is
 			' replaced by the expanded rows, inserted at the same position.
 			tempAddenda = tempAddenda.Remove(id0, ie0 - id0).Insert(id0, detailTemp)
 			End If
