@@ -148,7 +148,7 @@ Partial Public Class CLS_OperacionBAL
                     Dim mTotalComprobante As Double = Convert.ToDouble(Math.Round(Decimal.Subtract(Decimal.Subtract(Decimal.Add(Decimal.Subtract(Decimal.Add(mSubTotal, mTotalImpuestosTrasladados), mTotalImpuestosRetenidos), mISH), mImpLocRetenido), mTotalDescuento), 2))
 
                     'Validamos 
-                    If (mTotalComprobante - Math.Round(TotalMontoAplicado, 2)) > 0.09 Then
+                    If Math.Abs(mTotalComprobante - Math.Round(TotalMontoAplicado, 2)) > 0.09 Then
                         Throw New Exception(String.Format("El total de la prefactura {0} no cuadra con la suma de los montos de los Documentos Relacionados {1}. Favor de editar la prefactura o los Documentos Relacionados", mTotalComprobante, TotalMontoAplicado))
                     End If
 
@@ -176,6 +176,9 @@ Partial Public Class CLS_OperacionBAL
             Dim mDAO = New CLS_ComprobanteDAO
             Dim mOperacion As New CLS_OperacionBAL
             Dim mComprobante As CLS_ComprobanteInfo = mOperacion.GetFakeComprobante(OperacionInfo, Nothing)
+            If mComprobante Is Nothing Then
+                Throw New Exception("Ocurrio un problema al generar el paquete de envio ().")
+            End If
 
             'Obtengo TipoComprobante
             Dim mTipoComprobante As New CLS_TipoComprobanteBAL
