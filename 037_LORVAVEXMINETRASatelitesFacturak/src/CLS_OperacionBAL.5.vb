@@ -36,16 +36,16 @@ Partial Public Class CLS_OperacionBAL
             Comprobante = New ComprobanteEntity()
             ' Any Version outside these cases leaves Comprobante.Version unassigned. Both 4 and
             ' "3.2" produce "3.2".
-            Select Case OperacionInfo.Version
-                Case 0
+            Select Case CStr(OperacionInfo.Version)
+                Case "0"
                     Comprobante.Version = "2.0"
-                Case 1
+                Case "1"
                     Comprobante.Version = "3.0"
-                Case 2
+                Case "2"
                     Comprobante.Version = "2.2"
                 Case "", "3.2"
                     Comprobante.Version = "3.2"
-                Case 4
+                Case "4"
                     Comprobante.Version = "3.2"
             End Select
             ' The default date takes the day from InvoiceDate and the time of day from the moment
@@ -102,7 +102,7 @@ Partial Public Class CLS_OperacionBAL
                     End If
 
                     'Convertiendo a la moneda utilizada en la factura
-                    If String.Compare(OperacionInfo.Moneda, "PESOS", True) <> 0 AndAlso String.Compare(OperacionInfo.Moneda, "MXN", True) <> 0 Then
+                    If String.Compare(OperacionInfo.Moneda.Trim(), "PESOS", True) <> 0 AndAlso String.Compare(OperacionInfo.Moneda.Trim(), "MXN", True) <> 0 Then
                         _concepto.ValorUnitario = _concepto.ValorUnitario / OperacionInfo.Paridad
                         _concepto.Importe = _concepto.Importe / OperacionInfo.Paridad
                     End If
@@ -279,6 +279,7 @@ Partial Public Class CLS_OperacionBAL
                 End If
 
                 Comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Add(ishTrasladoLocal)
+                Comprobante.Complemento.ImpuestosLocales.TotaldeTraslados = ishTrasladoLocal.Importe
             End If
 
             ' A local retention requires a positive amount and rate. It reuses any Complemento and
@@ -326,9 +327,9 @@ Partial Public Class CLS_OperacionBAL
                 End If
 
                 Comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Add(localTranslated)
-                ' TotaldeTraslados is set from this entry alone. An ISH entry added above is not
-                ' included in it.
-                Comprobante.Complemento.ImpuestosLocales.TotaldeTraslados = localTranslated.Importe
+                ' TotaldeTraslados is the sum of every local transfer, including an ISH entry
+                ' added above.
+                Comprobante.Complemento.ImpuestosLocales.TotaldeTraslados = Comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Sum(Function(t) t.Importe)
                 localTranslatedImporte = localTranslated.Importe
             End If
 
