@@ -255,7 +255,7 @@ Partial Public Class CLS_OperacionBAL
                             ' base 108.00.
                             If DetalleInfo.BaseGravada > 0 Then
                                 Dim _BaseXConcepto As Decimal = DetalleInfo.BaseGravada
-                                If OperacionInfo.Moneda <> "MXN" Then _BaseXConcepto = _BaseXConcepto / OperacionInfo.Paridad
+                                If String.Compare(OperacionInfo.Moneda, "PESOS", True) <> 0 AndAlso String.Compare(OperacionInfo.Moneda, "MXN", True) <> 0 Then _BaseXConcepto = _BaseXConcepto / OperacionInfo.Paridad
                                 TrasladoIva.Base = Math.Round(_BaseXConcepto, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) + Math.Round(_iepsImporte, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) - Math.Round(_VatOperationDTInfo.DescuentoImporte, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
                             Else
                                 TrasladoIva.Base = Math.Round(.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) + Math.Round(_iepsImporte, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven) - Math.Round(_VatOperationDTInfo.DescuentoImporte, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
@@ -437,7 +437,7 @@ Partial Public Class CLS_OperacionBAL
                     TrasladoLocal.Importe = Math.Round(TrasladoLocal.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
 
                     .Complemento.ImpuestosLocales.TrasladosLocales.Add(TrasladoLocal)
-                    .Complemento.ImpuestosLocales.TotaldeTraslados = TrasladoLocal.Importe
+                    .Complemento.ImpuestosLocales.TotaldeTraslados += TrasladoLocal.Importe
                     TotalSanAmbiental += TrasladoLocal.Importe
                 End If
 
@@ -470,7 +470,7 @@ Partial Public Class CLS_OperacionBAL
                     TrasladoLocal.Importe = Math.Round(TrasladoLocal.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
 
                     .Complemento.ImpuestosLocales.TrasladosLocales.Add(TrasladoLocal)
-                    .Complemento.ImpuestosLocales.TotaldeTraslados = TrasladoLocal.Importe
+                    .Complemento.ImpuestosLocales.TotaldeTraslados += TrasladoLocal.Importe
                     TotalTrasladoLocal = TrasladoLocal.Importe
                 End If
 
@@ -499,7 +499,7 @@ Partial Public Class CLS_OperacionBAL
                                 trasladoLocal.Importe = Math.Round(trasladoLocal.Importe, gGeneralConfig.NoDecimalesCFD, MidpointRounding.ToEven)
 
                                 .Complemento.ImpuestosLocales.TrasladosLocales.Add(trasladoLocal)
-                                .Complemento.ImpuestosLocales.TotaldeTraslados = trasladoLocal.Importe
+                                .Complemento.ImpuestosLocales.TotaldeTraslados += trasladoLocal.Importe
                                 TotalImpuestoLocal += trasladoLocal.Importe
                             End If
                         Next
