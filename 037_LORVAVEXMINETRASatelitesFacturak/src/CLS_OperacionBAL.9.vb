@@ -44,38 +44,38 @@ Partial Public Class CLS_OperacionBAL
     Public Sub ReplaceValuesTest(ByVal mLorvavexComprobante As CFDLib.Entities.ComprobanteEntity)
         ' Values that are empty or only whitespace after Trim stay as they are. Other values keep
         ' their original spacing after the prefix, so "Centro" becomes "_PRUEBA_     Centro".
-        If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.Nombre.ToString.Trim) Then mLorvavexComprobante.Emisor.Nombre = "_PRUEBA_     " & mLorvavexComprobante.Emisor.Nombre
+        If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.Nombre) Then mLorvavexComprobante.Emisor.Nombre = "_PRUEBA_     " & mLorvavexComprobante.Emisor.Nombre
         If mLorvavexComprobante.Emisor.DomicilioFiscal IsNot Nothing Then
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.DomicilioFiscal.Calle.ToString.Trim) Then mLorvavexComprobante.Emisor.DomicilioFiscal.Calle = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.Calle
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.DomicilioFiscal.NoExterior.ToString.Trim) Then mLorvavexComprobante.Emisor.DomicilioFiscal.NoExterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.NoExterior
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.DomicilioFiscal.NoInterior.ToString.Trim) Then mLorvavexComprobante.Emisor.DomicilioFiscal.NoInterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.NoInterior
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.DomicilioFiscal.Colonia.ToString.Trim) Then mLorvavexComprobante.Emisor.DomicilioFiscal.Colonia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.Colonia
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.DomicilioFiscal.Referencia.ToString.Trim) Then mLorvavexComprobante.Emisor.DomicilioFiscal.Referencia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.Referencia
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.DomicilioFiscal.Calle) Then mLorvavexComprobante.Emisor.DomicilioFiscal.Calle = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.Calle
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.DomicilioFiscal.NoExterior) Then mLorvavexComprobante.Emisor.DomicilioFiscal.NoExterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.NoExterior
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.DomicilioFiscal.NoInterior) Then mLorvavexComprobante.Emisor.DomicilioFiscal.NoInterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.NoInterior
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.DomicilioFiscal.Colonia) Then mLorvavexComprobante.Emisor.DomicilioFiscal.Colonia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.Colonia
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.DomicilioFiscal.Referencia) Then mLorvavexComprobante.Emisor.DomicilioFiscal.Referencia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.DomicilioFiscal.Referencia
         End If
 
         ' ExpedidoEn is optional. When it is Nothing, only the fiscal address is marked.
         If mLorvavexComprobante.Emisor.ExpedidoEn IsNot Nothing Then
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.ExpedidoEn.Calle.ToString.Trim) Then mLorvavexComprobante.Emisor.ExpedidoEn.Calle = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.Calle
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.ExpedidoEn.NoExterior.ToString.Trim) Then mLorvavexComprobante.Emisor.ExpedidoEn.NoExterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.NoExterior
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.ExpedidoEn.NoInterior.ToString.Trim) Then mLorvavexComprobante.Emisor.ExpedidoEn.NoInterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.NoInterior
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.ExpedidoEn.Colonia.ToString.Trim) Then mLorvavexComprobante.Emisor.ExpedidoEn.Colonia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.Colonia
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Emisor.ExpedidoEn.Referencia.ToString.Trim) Then mLorvavexComprobante.Emisor.ExpedidoEn.Referencia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.Referencia
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.ExpedidoEn.Calle) Then mLorvavexComprobante.Emisor.ExpedidoEn.Calle = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.Calle
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.ExpedidoEn.NoExterior) Then mLorvavexComprobante.Emisor.ExpedidoEn.NoExterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.NoExterior
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.ExpedidoEn.NoInterior) Then mLorvavexComprobante.Emisor.ExpedidoEn.NoInterior = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.NoInterior
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.ExpedidoEn.Colonia) Then mLorvavexComprobante.Emisor.ExpedidoEn.Colonia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.Colonia
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Emisor.ExpedidoEn.Referencia) Then mLorvavexComprobante.Emisor.ExpedidoEn.Referencia = "_PRUEBA_     " & mLorvavexComprobante.Emisor.ExpedidoEn.Referencia
         End If
 
-        If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Nombre.ToString.Trim) Then mLorvavexComprobante.Receptor.Nombre = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Nombre
-        If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Email.ToString.Trim) Then mLorvavexComprobante.Receptor.Email = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Email
+        If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Nombre) Then mLorvavexComprobante.Receptor.Nombre = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Nombre
+        If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Email) Then mLorvavexComprobante.Receptor.Email = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Email
 
         ' The recipient address also marks Localidad, Municipio and Estado, which the issuer
         ' blocks leave unchanged.
         If mLorvavexComprobante.Receptor.Domicilio IsNot Nothing Then
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.Calle.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.Calle = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Calle
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.NoExterior.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.NoExterior = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.NoExterior
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.NoInterior.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.NoInterior = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.NoInterior
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.Colonia.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.Colonia = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Colonia
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.Localidad.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.Localidad = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Localidad
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.Referencia.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.Referencia = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Referencia
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.Municipio.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.Municipio = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Municipio
-            If Not String.IsNullOrEmpty(mLorvavexComprobante.Receptor.Domicilio.Estado.ToString.Trim) Then mLorvavexComprobante.Receptor.Domicilio.Estado = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Estado
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.Calle) Then mLorvavexComprobante.Receptor.Domicilio.Calle = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Calle
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.NoExterior) Then mLorvavexComprobante.Receptor.Domicilio.NoExterior = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.NoExterior
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.NoInterior) Then mLorvavexComprobante.Receptor.Domicilio.NoInterior = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.NoInterior
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.Colonia) Then mLorvavexComprobante.Receptor.Domicilio.Colonia = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Colonia
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.Localidad) Then mLorvavexComprobante.Receptor.Domicilio.Localidad = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Localidad
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.Referencia) Then mLorvavexComprobante.Receptor.Domicilio.Referencia = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Referencia
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.Municipio) Then mLorvavexComprobante.Receptor.Domicilio.Municipio = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Municipio
+            If Not String.IsNullOrWhiteSpace(mLorvavexComprobante.Receptor.Domicilio.Estado) Then mLorvavexComprobante.Receptor.Domicilio.Estado = "_PRUEBA_     " & mLorvavexComprobante.Receptor.Domicilio.Estado
         End If
     End Sub
 
