@@ -181,6 +181,9 @@ Public Class CLS_ProductoBAL
                     Dim ChkServiceProxy As New CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy
                     ChkServiceProxy.LicenseServiceActive()
                     ProjectInfo = ChkServiceProxy.GetProject(IdSinfProject)
+                    If ProjectInfo Is Nothing Then
+                        Throw New Exception(String.Format("No se encontró el proyecto {0}.", IdSinfProject))
+                    End If
                 End If
                 ' The global connection string is replaced on every call, before the SINF general
                 ' configuration is read.
