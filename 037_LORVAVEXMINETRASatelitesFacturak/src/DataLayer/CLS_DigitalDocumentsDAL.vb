@@ -193,7 +193,7 @@ Namespace DataLayer
                         Vals.Add(New CLS_FieldValues("NoRemision", .NoRemision, ModEnums.FieldType.Numeric))
                         Vals.Add(New CLS_FieldValues("ClavePadre", .ClavePadre, ModEnums.FieldType.String))
                         Vals.Add(New CLS_FieldValues("ClaveDocto", .ClaveDocto, ModEnums.FieldType.String))
-                        Vals.Add(New CLS_FieldValues("FileFullName", .FileFullName, ModEnums.FieldType.Numeric))
+                        Vals.Add(New CLS_FieldValues("FileFullName", .FileFullName, ModEnums.FieldType.String))
                     End With
                     result = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, Vals, Nothing, ConnectionString)
                     ' The new key has to be on the object before the file is stored, because
@@ -208,6 +208,7 @@ Namespace DataLayer
                 Console.WriteLine(mSg)
                 Throw New Exception(mSg)
             End Try
+            Return result
         End Function
 
         Public Function Update(Additional As CLS_DigitalDocumentsInfo) As Integer
@@ -224,7 +225,7 @@ Namespace DataLayer
                         ValsEnc.Add(New CLS_FieldValues("NoRemision", .NoRemision, ModEnums.FieldType.Numeric))
                         ValsEnc.Add(New CLS_FieldValues("ClavePadre", .ClavePadre, ModEnums.FieldType.String))
                         ValsEnc.Add(New CLS_FieldValues("ClaveDocto", .ClaveDocto, ModEnums.FieldType.String))
-                        ValsEnc.Add(New CLS_FieldValues("FileFullName", .FileFullName, ModEnums.FieldType.Numeric))
+                        ValsEnc.Add(New CLS_FieldValues("FileFullName", .FileFullName, ModEnums.FieldType.String))
 
                         Return CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, ValsEnc, Nothing, .Id, ConnectionString)
                     End With
@@ -334,7 +335,10 @@ Namespace DataLayer
                         Dim fileByteArray() As Byte = New Byte(fs.Length - 1) {}
                         fs.Read(fileByteArray, 0, fs.Length)
                         ' 3 * 1024 * 1024 = 3,145,728 bytes is the largest file accepted.
-                        If fs.Length > 3 * 1024 * 1024 Then Throw New Exception("El archivo no puede ser mayor a 3 MB")
+                        If fs.Length > 3 * 1024 * 1024 Then
+                            fs.Close()
+                            Throw New Exception("El archivo no puede ser mayor a 3 MB")
+                        End If
                         FileAttachInfo.FileName = fileInfo.Name
                         FileAttachInfo.FileData = fileByteArray
                         ' ContentType holds the file extension, including its leading dot, such as
