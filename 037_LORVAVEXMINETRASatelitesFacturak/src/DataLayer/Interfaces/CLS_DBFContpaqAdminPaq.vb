@@ -245,9 +245,9 @@ Namespace DataLayer.Interfaces
                                             ' the receptor keeps its defaults.
                                             If (Not _idClie Is Nothing) AndAlso _idClie > 0 Then
                                                 For Each rowCliente As DataRow In dtCatCtes.Rows
-                                                    ' The first customer whose code equals the id is
-                                                    ' used, and the search stops there.
-                                                    If rowCliente.Item("cCodigoc01").ToString().Trim() = _idClie.ToString.Trim Then
+                                                    ' The first customer whose catalog id equals the id
+                                                    ' is used, and the search stops there.
+                                                    If rowCliente.Item("cIdClien01").ToString().Trim() = _idClie.ToString.Trim Then
                                                         .Receptor.Rfc = rowCliente.Item("cRFC").ToString.Trim
                                                         .Receptor.RazonSocial = rowCliente.Item("cRazonSo01").ToString.Trim
                                                         Exit For
