@@ -93,12 +93,12 @@ Namespace DataLayer.Interfaces
                                                     ' layout, in which field 1 is the document type.
                                                     If data(1) = "3.3" Then
                                                         With operation
-                                                            ' IIf evaluates both arms, so GetCompanyEmisorRfc
-                                                            ' queries the company data for every file even in
-                                                            ' MultiEmpresa mode. The emitter RFC is empty when
+                                                            ' If evaluates only the chosen arm, so GetCompanyEmisorRfc
+                                                            ' queries the company data only outside
+                                                            ' MultiEmpresa mode. The file fails when
                                                             ' that lookup fails and the interface is not
                                                             ' MultiEmpresa.
-                                                            .RfcEmisor = IIf(oConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(data, 2), GetCompanyEmisorRfc)
+                                                            .RfcEmisor = If(oConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(data, 2), GetCompanyEmisorRfc)
                                                             .Version = GetStringValue(data, 1)
                                                             .TipoComprobante.Descripcion = GetStringValue(data, 3)
                                                             .FolioNumber = CType(GetDecimalValue(data, 4), String)
@@ -884,9 +884,9 @@ Namespace DataLayer.Interfaces
                                                                     End If
 
                                                                     .CuentaPago = GetStringValue(partes, 3)
-                                                                    ' IIf evaluates both arms here as well, so the
-                                                                    ' company lookup runs for every payment header.
-                                                                    .EmisorRFC = IIf(oConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(partes, 4), GetCompanyEmisorRfc)
+                                                                    ' If evaluates only the chosen arm here as well, so the
+                                                                    ' company lookup runs only outside MultiEmpresa mode.
+                                                                    .EmisorRFC = If(oConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(partes, 4), GetCompanyEmisorRfc)
                                                                     .RFC = GetStringValue(partes, 5)
                                                                     .RazonSocial = GetStringValue(partes, 6)
                                                                     .ReceptorEmail = GetStringValue(partes, 7)
@@ -1146,7 +1146,7 @@ Namespace DataLayer.Interfaces
 
         ''' <summary>
         ''' Reads the company RFC through the system connection string, not this object's
-        ''' connection. Returns an empty string when there is no company or the lookup throws.
+        ''' connection. Returns an empty string when there is no company. A failed lookup throws.
         ''' </summary>
         Private Function GetCompanyEmisorRfc() As String
             Dim sCompanyHost As String = String.Empty
@@ -1163,7 +1163,7 @@ Namespace DataLayer.Interfaces
                 End With
                 Return sCompanyHost
             Catch ex As Exception
-                Return String.Empty
+                Throw
             End Try
         End Function
 
