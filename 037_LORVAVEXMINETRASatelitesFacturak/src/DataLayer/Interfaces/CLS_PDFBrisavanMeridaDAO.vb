@@ -90,7 +90,7 @@ Namespace DataLayer.Interfaces
                                             ' Rows in data are the non-blank lines kept by
                                             ' ConvertPdfToText. Row 0 is the first of them, so the
                                             ' fixed rows 6, 8 and 9 count only non-blank lines.
-                                            mFile = New StreamReader(mFileToRead, System.Text.Encoding.Default)
+                                            mFile = New StreamReader(mFileToRead, System.Text.Encoding.UTF8)
                                             If (Not mFile Is Nothing) Then
                                                 Dim data As String()
 
@@ -223,11 +223,11 @@ Namespace DataLayer.Interfaces
                                                                     ' The address starts at row 9, column 1 when no
                                                                     ' suffix was found. Otherwise it starts just past
                                                                     ' the suffix.
-                                                                    Point1.Row = IIf(Not Point1.Found Or Point1.Row = 8, 9, Point1.Row)
-                                                                    ' This test reads Point1.Row after the line above
-                                                                    ' has already reassigned it, so the two lines must
-                                                                    ' stay in this order.
                                                                     Point1.Col = IIf(Not Point1.Found Or Point1.Row = 8, 1, Point1.Col + Len("SA DE CV"))
+                                                                    ' The test above reads Point1.Row before the line
+                                                                    ' below reassigns it, so the two lines must
+                                                                    ' stay in this order.
+                                                                    Point1.Row = IIf(Not Point1.Found Or Point1.Row = 8, 9, Point1.Row)
                                                                     ' Collects every character from the start point to
                                                                     ' the end of each row above DESCRIPTION. Only the
                                                                     ' first row uses the offset column, and rows are
@@ -269,8 +269,8 @@ Namespace DataLayer.Interfaces
                                                                     Point2 = PointOfStringInText(data, "Conceptos")
                                                                     mEstado = IIf(Point2.Found, GetMappedStringValue(data, Point2.Row - 2, data(Point2.Row - 2).Length() - 8, 3).Trim, "")
 
-                                                                    Point1.Row = IIf(Not Point1.Found Or Point1.Row = 8, 9, Point1.Row)
                                                                     Point1.Col = IIf(Not Point1.Found Or Point1.Row = 8, 1, Point1.Col + Len("SA DE CV"))
+                                                                    Point1.Row = IIf(Not Point1.Found Or Point1.Row = 8, 9, Point1.Row)
                                                                     For i = Point1.Row To Point2.Row - 2
                                                                         For k = Point1.Col To data(i).Length
                                                                             mDomicilio = mDomicilio & Mid(data(i), k, 1)
