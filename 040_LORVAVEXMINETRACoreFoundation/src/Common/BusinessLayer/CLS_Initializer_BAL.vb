@@ -102,6 +102,7 @@ Public Class CLS_Initializer_BAL
 
                 If ExistUsuario_(Parameters(0), Parameters(1), PROCNASA.GLOBAL.CONFIG.PassConnectionString) Then
                     PROCNASA.GLOBAL.gUsuario = PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(Parameters(0))
+                    m_LoggedIn = True
                 Else
                     result = "El usuario especificado no existe, favor de verificar los datos."
                     Return result
