@@ -209,7 +209,7 @@ Public Class CLS_Monitor_BAL
 
 
             For Each oProjecInfo As CLS_ProjectInfo In oProjectsList.FindAll(Function(x) x.EbookDatabase.Equals("db_sampleAuditaNet_E", StringComparison.CurrentCultureIgnoreCase))
-                ' Any failure in this project is swallowed and the next project is checked.
+                ' Any failure in this project is logged and the next project is checked.
                 Try
                     Dim oConnStr As String = SqlHelper.BuildSQLConnectionString(oProjecInfo.EbookServer, oProjecInfo.EbookUser, oProjecInfo.EbookPassword, oProjecInfo.EbookDatabase)
                     If Not SqlHelper.VerifyDatabaseConnection(oConnStr, 5) Then
@@ -295,8 +295,8 @@ Public Class CLS_Monitor_BAL
                                                 ProgramParametersBAL, RisksCategoryBAL)
                             Next
 
-                        Catch
-
+                        Catch ex As Exception
+                            Functions.Log($"CheckRisksByLevel: {oProjecInfo.ProjectName}: {satelliteInfo.ProgramCode}: {ex.Message}", EventLogEntryType.Error, 0)
                         End Try
 
                     Next
@@ -318,7 +318,8 @@ Public Class CLS_Monitor_BAL
                         VerifyAlertRule(oRiskInfo, oRiskBal, oRiskNotificationBal, oProceduresDbBal,
                                         ProgramParametersBAL, RisksCategoryBAL)
                     Next
-                Catch
+                Catch ex As Exception
+                    Functions.Log($"CheckRisksByLevel: {oProjecInfo.ProjectName}: {ex.Message}", EventLogEntryType.Error, 0)
                 End Try
 
             Next
