@@ -259,11 +259,12 @@ Namespace eBOOK.BusinessLayer.InternalBooks
 
         Public Sub SaveRiskAndPermits(ByVal RiskInfo As CLS_Risks_Info)
             Dim Transact As CLS_SqlCommandWithTransaction = Nothing
+            Dim OriginalId As Integer = RiskInfo.Id
             Try
                 Transact = New CLS_SqlCommandWithTransaction(ConnectionString)
 
-                ' The returned value replaces the caller's Id. If an update touches no rows, the
-                ' entity's Id becomes 0 before the rollback.
+                ' The returned value replaces the caller's Id. On rollback the entity's Id is
+                ' restored to its value before the save.
                 RiskInfo.Id = Save(RiskInfo, Transact)
                 If RiskInfo.Id <= 0 Then
                     Throw New Exception("Ocurrio un error al intentar guardar")
@@ -298,6 +299,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                 If Transact IsNot Nothing Then
                     Transact.RollBackTransaction()
                 End If
+                RiskInfo.Id = OriginalId
                 Throw New Exception($"SaveRiskAndPermits: {ex.Message}")
             End Try
         End Sub
@@ -584,7 +586,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                     End If
 
                     'Ejecutar el procedimiento
-                    Dim tbl As DataTable = SqlHelper.GetTableFromStoredProcedure($"usp_{procedureDbInfo.Name}", par, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 0)
+                    Dim tbl As DataTable = SqlHelper.GetTableFromStoredProcedure($"usp_{procedureDbInfo.Name}", par, RisksBal.ConnectionString, 0)
                     Resolved = tbl IsNot Nothing AndAlso tbl.Rows.Count > 0
 
                 Catch
