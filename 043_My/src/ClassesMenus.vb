@@ -66,8 +66,7 @@ Public NotInheritable Class AccessLogService
 
     Public Shared Function RecordLogout(oUsuario As CLS_USUARIO, Conexion As String) As Integer
         Dim FechaSalida As String = FormatearDatetime_A_Texto(Now)
-        UPActualizarSalida(oUsuario.Iniciales, oUsuario.IniSesion, Conexion)
-        Return 0
+        Return UPActualizarSalida(oUsuario.Iniciales, oUsuario.IniSesion, Conexion)
     End Function
 
 
@@ -84,21 +83,24 @@ Public NotInheritable Class AccessLogService
     End Function
 
     Private Shared Function Acceso(Iniciales As String, finicio As String, Conexion As String) As Integer
-        Dim Sesion As String = Iniciales
+        Dim Sesion As String = Replace(Iniciales, "'", "''")
         Dim Terminal_Log As String = finicio
         Dim All As String = "All"
         Dim dt As New DataTable
         Dim SQL As String
         Try
-            SQL = "SELECT IFNULL(MAX(LogCount)+1,0) AS Intentos FROM LogAccesos WHERE Usuario='" & Sesion & ResourceStrings.GetString(589868407) & Terminal_Log & ResourceStrings.GetString(589868417) & All & ResourceStrings.GetString(589868459)
-            Dim cn As New SqlConnection(Conexion)
-            cn.Open()
-            Dim cm As New SqlCommand
-            cm.Connection = cn
-            cm.CommandTimeout = 999
-            cm.CommandText = SQL
-            Dim da As New SqlDataAdapter(cm)
-            da.Fill(dt)
+            SQL = "SELECT ISNULL(MAX(LogCount)+1,0) AS Intentos FROM LogAccesos WHERE Usuario='" & Sesion & ResourceStrings.GetString(589868407) & Terminal_Log & ResourceStrings.GetString(589868417) & All & ResourceStrings.GetString(589868459)
+            Using cn As New SqlConnection(Conexion)
+                cn.Open()
+                Using cm As New SqlCommand
+                    cm.Connection = cn
+                    cm.CommandTimeout = 999
+                    cm.CommandText = SQL
+                    Using da As New SqlDataAdapter(cm)
+                        da.Fill(dt)
+                    End Using
+                End Using
+            End Using
             If dt.Rows.Count > 0 Then
                 Return dt.Rows(0).Item("Intentos")
             Else
@@ -113,7 +115,7 @@ Public NotInheritable Class AccessLogService
 
 #Region "Query"
     Private Shared Function UPInsertarSalidaSist(Iniciales As String, FechaEntrada As String, FechaSalida As String, Conexion As String) As Integer
-        Dim LaSesion As String = Iniciales
+        Dim LaSesion As String = Replace(Iniciales, "'", "''")
         Dim LaHora As String = FechaEntrada
         Dim LaTerminal As String = "All"
         Dim LaSalida As String = FechaSalida
@@ -127,7 +129,7 @@ Public NotInheritable Class AccessLogService
     End Function
 
     Private Shared Function UPActualizarSalida(Iniciales As String, FechaEntrada As String, Conexion As String) As Integer
-        Dim Sesion As String = Iniciales
+        Dim Sesion As String = Replace(Iniciales, "'", "''")
         Dim Terminal_Log As String = "All"
         Dim Inicio As String = FechaEntrada
         Dim ONU As String = "Salir"
@@ -137,7 +139,8 @@ Public NotInheritable Class AccessLogService
                 SqlHelper.ExecuteNonQuery("UPDATE LogAccesos SET LogCount = " & ONU & ResourceStrings.GetString(589868217) & Sesion & ResourceStrings.GetString(589868417) & Terminal_Log & ResourceStrings.GetString(589868225) & Inicio & ResourceStrings.GetString(589868459), Conexion)
                 Return 0
             End If
-        Catch
+        Catch ex As Exception
+            MessageBox.Show("No se pudo registrar la salida." & ex.Message, "Error de conexión", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return -1
         End Try
     End Function
