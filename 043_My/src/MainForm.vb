@@ -102,7 +102,7 @@ Public Class MainForm
 				Dim row As DataRow
 
 				'Buscamos registro existente
-				Dim results As DataRow() = dsSQL.Tables(DATA.vw_helper_usuarios).Select("txt_usuario = '" & CodeBox.Text & "'")
+				Dim results As DataRow() = dsSQL.Tables(DATA.vw_helper_usuarios).Select("txt_usuario = '" & CodeBox.Text.Replace("'", "''") & "'")
 				Dim nUsuario As Integer = 0
 
 				If results.Length > 0 Then
@@ -169,7 +169,7 @@ Public Class MainForm
 	Private Sub CodeBox_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles CodeBox.Leave
 		Try
 			'Buscamos registro existente
-			Dim results As DataRow() = dsSQL.Tables(DATA.vw_helper_usuarios).Select("txt_usuario = '" & CodeBox.Text & "'")
+			Dim results As DataRow() = dsSQL.Tables(DATA.vw_helper_usuarios).Select("txt_usuario = '" & CodeBox.Text.Replace("'", "''") & "'")
 			If results.Length > 0 Then
 				Dim row As DataRow
 				row = results(0)
