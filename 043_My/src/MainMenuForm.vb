@@ -246,12 +246,12 @@ Public NotInheritable Class MainMenuForm
             Dim iOptionId = CInt(mnuItemTag)
             Dim zExec As CLS_MENU_FILE = New CLS_MENU_FILE()
             Dim xOption As CLS_MenuOptionInfo = zExec.GetMenuOption(iOptionId)
-            SetProgramMessage(String.Format("Ejecutando la opción del menú {0}", xOption.ShortDescription))
 
 
             If xOption Is Nothing OrElse xOption.Id <= 0 Then
                 Exit Try
             End If
+            SetProgramMessage(String.Format("Ejecutando la opción del menú {0}", xOption.ShortDescription))
             ex0.ExecuteOptionMenu(xOption, 1, 0)
 
             'Se introduce la opción seleccionada en la bitacora
@@ -455,9 +455,9 @@ Public NotInheritable Class MainMenuForm
 
             If zCfg > 0 Then
                 Dim xOption As CLS_MenuOptionInfo = New CLS_MENU_FILE().GetMenuOption(zCfg)
-                SetProgramMessage(String.Format("Ejecutando la opción del menú {0}", xOption.ShortDescription))
 
                 If xOption IsNot Nothing AndAlso xOption.Id > 0 Then
+                    SetProgramMessage(String.Format("Ejecutando la opción del menú {0}", xOption.ShortDescription))
                     ex0.ExecuteOptionMenu(xOption, 1, 0)
                 End If
             End If
@@ -504,7 +504,7 @@ Public NotInheritable Class MainMenuForm
                 i -= 1
             End While
 
-            If i <= 0 Then
+            If Not oCls.UserHasPermitionToProject(gUsuario.Iniciales, CInt(CONFIG.ProjectCode)) Then
                 MessageBox.Show("El proyecto no puede ser continuado con los permisos actuales, la sesión será finalizada.")
                 Application.Exit()
                 Return False
@@ -568,53 +568,53 @@ Public NotInheritable Class MainMenuForm
             RibbonControl.StatusBar.ItemLinks.Clear()
 
             RibbonControl.StatusBar.ItemLinks.Add(blblForma)
-            If RibbonControl.Items.Contains(blblForma) Then
+            If Not RibbonControl.Items.Contains(blblForma) Then
                 RibbonControl.Items.Add(blblForma)
             End If
             RibbonControl.StatusBar.ItemLinks.Add(blblVersion)
-            If RibbonControl.Items.Contains(blblVersion) Then
+            If Not RibbonControl.Items.Contains(blblVersion) Then
                 RibbonControl.Items.Add(blblVersion)
             End If
 
             RibbonControl.StatusBar.ItemLinks.Add(blblUsuario)
-            If RibbonControl.Items.Contains(blblUsuario) Then
+            If Not RibbonControl.Items.Contains(blblUsuario) Then
                 RibbonControl.Items.Add(blblUsuario)
             End If
 
             RibbonControl.StatusBar.ItemLinks.Add(blblProyecto)
-            If RibbonControl.Items.Contains(blblProyecto) Then
+            If Not RibbonControl.Items.Contains(blblProyecto) Then
                 RibbonControl.Items.Add(blblProyecto)
             End If
 
             RibbonControl.StatusBar.ItemLinks.Add(ProgramMessageBarStaticItem)
-            If RibbonControl.Items.Contains(ProgramMessageBarStaticItem) Then
+            If Not RibbonControl.Items.Contains(ProgramMessageBarStaticItem) Then
                 RibbonControl.Items.Add(ProgramMessageBarStaticItem)
             End If
 
             RibbonControl.StatusBar.ItemLinks.Add(MailboxBarStaticItem)
-            If RibbonControl.Items.Contains(MailboxBarStaticItem) Then
+            If Not RibbonControl.Items.Contains(MailboxBarStaticItem) Then
                 RibbonControl.Items.Add(MailboxBarStaticItem)
             End If
 
             RibbonControl.StatusBar.ItemLinks.Add(FlagsBarStaticItem)
-            If RibbonControl.Items.Contains(FlagsBarStaticItem) Then
+            If Not RibbonControl.Items.Contains(FlagsBarStaticItem) Then
                 RibbonControl.Items.Add(FlagsBarStaticItem)
             End If
 
             RibbonControl.StatusBar.ItemLinks.Add(ProgressBarEditItem)
-            If RibbonControl.Items.Contains(ProgressBarEditItem) Then
+            If Not RibbonControl.Items.Contains(ProgressBarEditItem) Then
                 RibbonControl.Items.Add(ProgressBarEditItem)
             End If
 
             'alerter control
             RibbonControl.StatusBar.ItemLinks.Add(AlertBarStaticItem)
-            If RibbonControl.Items.Contains(AlertBarStaticItem) Then
+            If Not RibbonControl.Items.Contains(AlertBarStaticItem) Then
                 RibbonControl.Items.Add(AlertBarStaticItem)
             End If
             '-----------------------------------------------------------------
 
             RibbonControl.StatusBar.ItemLinks.Add(ActualTimeBarStaticItem)
-            If RibbonControl.Items.Contains(ActualTimeBarStaticItem) Then
+            If Not RibbonControl.Items.Contains(ActualTimeBarStaticItem) Then
                 RibbonControl.Items.Add(ActualTimeBarStaticItem)
             End If
 
@@ -1000,7 +1000,6 @@ Public NotInheritable Class MainMenuForm
 
     Public Sub ChangeToProject(ByVal project As CLS_ProjectInfo)
         Try
-            AccessLogService.RecordLogout(gUsuario, CONFIG.CONN_STRING_PASS)
             Dim zBALCHKNET As New CLS_Project()
             Dim cfg As LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 = zBALCHKNET.GetConnectionStringsObject(project)
             Dim zPermissionService As New CLS_ProjectPermit
@@ -1008,6 +1007,7 @@ Public NotInheritable Class MainMenuForm
                 MessageBox.Show("El usuario no tiene accesos en el proyecto seleccionado")
                 Exit Sub
             End If
+            AccessLogService.RecordLogout(gUsuario, CONFIG.CONN_STRING_PASS)
 
             If zBALCHKNET.VerifyConnectionToProjectDatabases(project) Then
                 '<---Verificar que el usuario esté en el proyecto
@@ -1016,7 +1016,7 @@ Public NotInheritable Class MainMenuForm
                     Dim product1 As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_ProductInfo() With {.ConnectionString = cfg.EstuderConnectionString}
                     Dim xProd1 As LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_ProductInfo = product1.GetEntityObject()
                     If xProd1.EstuderVersion < "1.0.0.0" Then
-                        If MessageBox.Show(String.Format("La versión de la base de datos ({0}) no corresponde con la versión del sistema ({1}). ¿Desea actualizar la base de datos {2}?", "1.0.0.0", xProd1.EstuderVersion, vbCrLf), "Actualizar bases de datos", MessageBoxButtons.YesNo, MessageBoxIcon.[Question]) = Windows.Forms.DialogResult.Yes Then
+                        If MessageBox.Show(String.Format("La versión de la base de datos ({0}) no corresponde con la versión del sistema ({1}). ¿Desea actualizar la base de datos {2}?", xProd1.EstuderVersion, "1.0.0.0", vbCrLf), "Actualizar bases de datos", MessageBoxButtons.YesNo, MessageBoxIcon.[Question]) = Windows.Forms.DialogResult.Yes Then
                             Dim xBalPro As New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project()
                             Using frmProgress As New xFrmProgress(xBalPro.ProgressTable)
                                 With frmProgress
@@ -1224,7 +1224,7 @@ Public NotInheritable Class MainMenuForm
 
     Private Function UserShortcutConfiguration(ByVal sGI As RecordPopup) As Boolean
         Try
-            Dim zSHC As New MenuPermissionForm()
+            Using zSHC As New MenuPermissionForm()
             zSHC.SetSavedLocation(Me.PointToClient(MousePosition))
             zSHC.SetSelectedEntry(sGI)
             zSHC.ShowDialog()
@@ -1232,6 +1232,7 @@ Public NotInheritable Class MainMenuForm
                 'obtener la configuracion de accesos directos
                 GetShortcutConfiguration()
             End If
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Format("Error al configurar el acceso directo." & vbNewLine & _
                                           "-Error: {0}", ex.Message))
