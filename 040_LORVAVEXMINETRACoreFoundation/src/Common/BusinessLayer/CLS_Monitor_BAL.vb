@@ -355,9 +355,9 @@ Public Class CLS_Monitor_BAL
                             oHashTable.Add(ProgramParameter.Name, ProgramParameter.DefaultValue)
                         Next
                     End If
-                    ' Runs "usp_" plus the stored name on the system connection, not the project
-                    ' connection. A Nothing procedureDbInfo throws here and counts as not firing.
-                    Dim dtResult As DataTable = SqlHelper.GetTableFromStoredProcedure($"usp_{procedureDbInfo.Name}", oHashTable, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 0)
+                    ' Runs "usp_" plus the stored name on the project connection. A Nothing
+                    ' procedureDbInfo throws here and counts as not firing.
+                    Dim dtResult As DataTable = SqlHelper.GetTableFromStoredProcedure($"usp_{procedureDbInfo.Name}", oHashTable, RisksBal.ConnectionString, 0)
                     bVerifyingRule = dtResult IsNot Nothing AndAlso dtResult.Rows.Count > 0
                 Catch
                     bVerifyingRule = False
