@@ -339,6 +339,7 @@ Public Class CLS_Risks_BAL
 
     Public Sub SaveRiskAndPermits(ByVal RiskInfo As CLS_Risks_Info)
         Dim Transact As CLS_SqlCommandWithTransaction = Nothing
+        Dim OriginalId As Integer = RiskInfo.Id
         Try
 
             Transact = New CLS_SqlCommandWithTransaction(ConnectionString)
@@ -382,6 +383,7 @@ Public Class CLS_Risks_BAL
                 Transact.RollBackTransaction()
                 Transact = Nothing
             End If
+            RiskInfo.Id = OriginalId
 
             Throw New Exception(String.Format("SaveRiskAndPermits: {0}", ex.Message))
         End Try
