@@ -93,7 +93,7 @@ Public Class CLS_Initializer_BAL
         Try
             LoadLorvavex(Path)
 
-            If Not PROCNASA.DataAccess.SqlHelper.VerifyDatabaseConnection(PROCNASA.GLOBAL.CONFIG.SystemConnectionString) Then
+            If Not PROCNASA.DataAccess.SqlHelper.VerifyDatabaseConnection(PROCNASA.GLOBAL.CONFIG.SystemConnectionString) OrElse Not PROCNASA.DataAccess.SqlHelper.VerifyDatabaseConnection(PROCNASA.GLOBAL.CONFIG.PassConnectionString) Then
                 result = String.Format("No fue posible conectarse con los datos de conexion: {0}", PROCNASA.GLOBAL.CONFIG.ProjectName)
                 Return result
             End If
