@@ -189,8 +189,7 @@ Public Class CLS_ImpuestoProducto_DAL
                                         End If
                                         If concepto.Impuestos.Retenciones IsNot Nothing AndAlso concepto.Impuestos.Retenciones.Count > 0 Then
                                             For Each retenido In concepto.Impuestos.Retenciones
-                                                Dim exits As CLS_ImpuestoProducto_Info = info.Find(Function(x) x.IdDetalle = det.IdDet AndAlso String.Compare(x.Impuesto, retenido.Impuesto.ToString, True) = 0 AndAlso x.TasaOCuota = retenido.TasaOCuota AndAlso String.Compare(x.Tipo, "Retencion", True) = 0 AndAlso String.Compare(x.TipoFactor, retenido.TipoFactor.ToString, True) = 0)
-                                                If exits IsNot Nothing Then
+                                                Dim exits As CLS_ImpuestoProducto_Info = info.Find(Function(x) x.IdDetalle = det.IdDet AndAlso String.Compare(x.Impuesto, retenido.Impuesto.ToString, True) = 0 AndAlso x.TasaOCuota = retenido.TasaOCuota AndAlso String.Compare(x.Tipo, "Retención", True) = 0 AndAlso String.Compare(x.TipoFactor, retenido.TipoFactor.ToString, True) = 0)
                                                     If exits Is Nothing Then
                                                         info.Add(New CLS_ImpuestoProducto_Info With {.Base = retenido.Base,
                                                                                                      .IdDetalle = det.IdDet,
@@ -203,7 +202,6 @@ Public Class CLS_ImpuestoProducto_DAL
                                                     Else
                                                         exits.Importe += retenido.Importe
                                                     End If
-                                                End If
                                             Next
                                         End If
                                         If info.Count > 0 Then
