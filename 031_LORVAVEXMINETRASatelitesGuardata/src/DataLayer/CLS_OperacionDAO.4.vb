@@ -65,10 +65,10 @@ Namespace DataLayer
                     Header.Add(New CLS_FieldValues("numIVA", Convert.ToInt32(.TasaIva), FieldType.Numeric))
                     Header.Add(New CLS_FieldValues("NodeOrden", .NumeroOrden))
 
-                    ' NumeroControl must not be Nothing, because Trim runs before the emptiness
-                    ' test. A blank or all-space value leaves NoControl out of the header.
+                    ' NumeroControl is checked before it is trimmed, so a Nothing value is
+                    ' skipped. A blank or all-space value leaves NoControl out of the header.
                     ' Otherwise the trimmed text is written.
-                    If Not String.IsNullOrEmpty(.NumeroControl.Trim) Then
+                    If Not String.IsNullOrWhiteSpace(.NumeroControl) Then
                         Header.Add(New CLS_FieldValues("NoControl", .NumeroControl.Trim))
                     End If
 
