@@ -52,7 +52,7 @@ Partial Public Class CLS_OperacionDAO
                 ListaEncabezado.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("NumOrden", .NumeroOrden))
                 ' The control number is written trimmed. When it is empty or only whitespace, the
                 ' field is left out of the list instead of being sent blank.
-                If Not String.IsNullOrEmpty(.NumeroControl.Trim) Then ListaEncabezado.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("NumControl", .NumeroControl.Trim))
+                If Not String.IsNullOrWhiteSpace(.NumeroControl) Then ListaEncabezado.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("NumControl", .NumeroControl.Trim))
                 ListaEncabezado.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("NumRemision", .NumeroRemision))
                 ListaEncabezado.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("MotivoDescuento", .MotivoDescuento))
                 ' The header discount is stored both as a percentage and as an amount. Neither is
