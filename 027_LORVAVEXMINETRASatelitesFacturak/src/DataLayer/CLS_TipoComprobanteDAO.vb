@@ -193,7 +193,7 @@ Public Class CLS_TipoComprobanteDAO
                 ' eFO_cfdType 4 is returned.
                 Dim Rows() As DataRow = tbCfdTypes.Select("eFO_cfdType=4")
 
-                Operacion = GetTipoComprobante(Rows(0))
+                If Rows.Length > 0 Then Operacion = GetTipoComprobante(Rows(0))
             End If
 
             Return Operacion
@@ -687,9 +687,8 @@ Public Class CLS_TipoComprobanteDAO
             ' Each criterion below is appended as " and ...", after a condition that holds for every row.
             Dim lsql As New StringBuilder(" where 1=1 ")
             If lInfo.CFDDirection <> lBook.CFDDirection Then
-                ' The direction is written as 0 for FacturasEmitidas and as 1 for any other
-                ' non-default direction.
-                lsql.Append(String.Format(" and {0}={1}", "eFO_Direction", IIf(lInfo.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas, 0, 1)))
+                ' The direction is written as its enum value, as Insert stores it.
+                lsql.Append(String.Format(" and {0}={1}", "eFO_Direction", Convert.ToInt32(lInfo.CFDDirection)))
             End If
             If String.Compare(lInfo.Descripcion.Trim, lBook.Descripcion.Trim, True) <> 0 Then
                 lsql.Append(String.Format(" and {0}='{1}'", "eFO_description", lInfo.Descripcion.Replace("'", "''")))
