@@ -30,7 +30,7 @@ Namespace DataLayer
                 Dim Query As String = String.Format("select {0} from {1} where num_doc>0 {2} ", Fields.ToString.Trim, TableOp.ToString.Trim, ExtraFilters)
                 Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
-                Return Nothing
+                Throw
             End Try
         End Function
 
@@ -51,7 +51,7 @@ Namespace DataLayer
                 Query = "select * from eEmployee where (num_doc > 0) and ((EstatusMigracionZalbeno is null) or (EstatusMigracionZalbeno = 0))"
                 Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
-                Return Nothing
+                Throw
             End Try
         End Function
 
@@ -128,7 +128,7 @@ Namespace DataLayer
                 End If
                 Return cresfact06
             Catch ex As Exception
-                Return cresfact06
+                Throw
             End Try
         End Function
 
