@@ -61,7 +61,7 @@ Namespace DataLayer
                 Query = "select COUNT(NumEmpleado) as NumEmpleado from eEmployee where (num_doc > 0) and ((EstatusMigracionZalbeno is null) or (EstatusMigracionZalbeno = 0))"
                 Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
-                Return Nothing
+                Throw
             End Try
         End Function
 
@@ -71,7 +71,7 @@ Namespace DataLayer
                 Query = "select UPPER(RazonSocial) as RazonSocial, UPPER(RFCEmpresa) as RFCEmpresa, UPPER(RegistroPatronal) as RegistroPatronal, UPPER(Departamento) as Departamento, UPPER(Puesto) as Puesto, UPPER(Sindicalizado) as Sindicalizado from eEmployee where ((EstatusMigracionZalbeno = 0) or (EstatusMigracionZalbeno is null)) group by RazonSocial, RFCEmpresa, RegistroPatronal, Departamento, Puesto, Sindicalizado ;"
                 Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
-                Return Nothing
+                Throw
             End Try
         End Function
 
@@ -81,7 +81,7 @@ Namespace DataLayer
                 Query = String.Format("select Top {0} RazonSocial, RFCEmpresa, NumEmpleado, RegistroPatronal, Departamento, Puesto, Sindicalizado, TipoContrato, FechaInicioRelLaboral, PeriodicidadPago, Nombre, SalarioBaseCotApor, SalarioDiarioIntegrado, CuentaBancaria, NumSeguridadSocial, Rfc, Curp, CLAVE_EMPRESA, CLAVE_SUCURSAL, CLAVE_DEPARTAMENTO, CLAVE_PUESTO, CLAVE_CENTROC from eEmployee where (num_doc > 0) and ((EstatusMigracionZalbeno is null) or (EstatusMigracionZalbeno = 0)) ;", Registros)
                 Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
-                Return Nothing
+                Throw
             End Try
         End Function
 
