@@ -278,10 +278,15 @@ Namespace DataLayer
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
 
-                    selectCmd += String.Format("select NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,isPaid, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento from {0} where (num_doc>0) and (InvoiceDate between '{1}' and '{2}')", TableName, FechaInicio_str, FechaFinal_str)
-                    selectCmd &= IIf(TotalTables > UnionMarkIndex, String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                    If Not String.IsNullOrEmpty(TableName) Then
+                        selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                        selectCmd += String.Format("select NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,isPaid, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento from {0} where (num_doc>0) and (InvoiceDate between '{1}' and '{2}')", TableName, FechaInicio_str, FechaFinal_str)
+                    End If
                     UnionMarkIndex += 1
                 Next
+                If String.IsNullOrEmpty(selectCmd) Then
+                    Return New DataTable()
+                End If
                 selectCmd += String.Format("{0}{1}ORDER BY InvoiceDate DESC", vbCrLf, Space(1))
 
                 'Regresando resultados
@@ -310,10 +315,15 @@ Namespace DataLayer
                 For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
-                    selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (ClaveCliente='{1}')", TableName, Funciones.sqlEscape(ClaveCliente))
-                    selectCmd &= IIf(TotalTables > UnionMarkIndex, String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                    If Not String.IsNullOrEmpty(TableName) Then
+                        selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                        selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (ClaveCliente='{1}')", TableName, Funciones.sqlEscape(ClaveCliente))
+                    End If
                     UnionMarkIndex += 1
                 Next
+                If String.IsNullOrEmpty(selectCmd) Then
+                    Return New DataTable()
+                End If
 
                 selectCmd += String.Format("{0}{1}ORDER BY InvoiceDate DESC", vbCrLf, Space(1))
 
@@ -367,10 +377,15 @@ Namespace DataLayer
                 For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
-                    selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (RECEPTORRFC='{1}')", TableName, Funciones.sqlEscape(RFCCliente))
-                    selectCmd &= IIf(TotalTables > UnionMarkIndex, String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                    If Not String.IsNullOrEmpty(TableName) Then
+                        selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                        selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (RECEPTORRFC='{1}')", TableName, Funciones.sqlEscape(RFCCliente))
+                    End If
                     UnionMarkIndex += 1
                 Next
+                If String.IsNullOrEmpty(selectCmd) Then
+                    Return New DataTable()
+                End If
 
                 selectCmd += String.Format("{0}{1}ORDER BY InvoiceDate DESC", vbCrLf, Space(1))
 
@@ -396,10 +411,15 @@ Namespace DataLayer
                     Dim BookId As Integer = row("cve_bloq")
                     Dim TableName As String = row("tab_enc").ToString().Trim()
 
-                    selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl,isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento from {0} where (num_doc>0)and(FolioNumber='{1}')", TableName, FolioNumber)
-                    selectCmd &= IIf(TotalTables > UnionMarkIndex, String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                    If Not String.IsNullOrEmpty(TableName) Then
+                        selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
+                        selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl,isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento from {0} where (num_doc>0)and(FolioNumber='{1}')", TableName, FolioNumber)
+                    End If
                     UnionMarkIndex += 1
                 Next
+                If String.IsNullOrEmpty(selectCmd) Then
+                    Return New DataTable()
+                End If
 
                 'Regresando resultados
                 Return ExecuteDatatable(selectCmd, Nothing, Nothing)
