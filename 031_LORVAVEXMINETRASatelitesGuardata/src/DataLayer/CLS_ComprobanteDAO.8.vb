@@ -339,10 +339,10 @@ Partial Public Class CLS_ComprobanteDAO
             For Each dr As DataRow In dtBooks.Rows
                 BookIdCur = CType(dr("cve_bloq"), Integer)
                 tcta = objClsBook.GetHeaderTableName(BookIdCur)
-                ' The literal is written month first and the comparison is strictly greater, so an
-                ' invoice exactly at InitialDate is left out. SQL Server reads the literal by the
-                ' session date format, which must be month-day-year for this to hold.
-                Sql &= String.Format("select FolioSeries,FolioNumber,InvoiceDate from {0} where (num_doc>0)and({1}>'{2}')", tcta, "InvoiceDate", Format(InitialDate, "MM/dd/yyyy HH:mm:ss"))
+                ' The literal is written as yyyyMMdd, which does not depend on the server language,
+                ' and the comparison is strictly greater, so an invoice exactly at InitialDate is
+                ' left out.
+                Sql &= String.Format("select FolioSeries,FolioNumber,InvoiceDate from {0} where (num_doc>0)and({1}>'{2}')", tcta, "InvoiceDate", Format(InitialDate, "yyyyMMdd HH:mm:ss"))
                 Sql &= IIf(maxBooks > currentBook, String.Format("{0} {1} {0}", vbCrLf, keyword), "")
                 currentBook += 1
             Next
