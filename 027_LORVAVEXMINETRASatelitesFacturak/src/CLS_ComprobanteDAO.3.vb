@@ -136,7 +136,7 @@ Partial Public Class CLS_ComprobanteDAO
             ' The row to update is found by ComprobanteInfo.Id in the named book. Every field
             ' in Registro_Comprobante is passed, including the ones added only under a
             ' condition above.
-            Result = Functions.UpdateinBook(Book_Name, Registro_Comprobante, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
+            Result = Functions.UpdateinBook(Book_Name, Registro_Comprobante, Nothing, ComprobanteInfo.Id, Transaction, Me.ConnectionString)
 
             ' ComprobanteBookId is set whether or not the update reported a result.
             ComprobanteInfo.ComprobanteBookId = BookId
