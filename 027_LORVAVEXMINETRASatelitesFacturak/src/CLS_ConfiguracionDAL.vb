@@ -115,9 +115,9 @@ Public Class CLS_ConfiguracionDAL
 
 
 
-                ' A null SavePrepago reads as False. Otherwise the stored value is compared with
-                ' True.
-                tempConfig.SavePrepago = If(Not IsDBNull(drConfig("SavePrepago")), drConfig("SavePrepago") = True, 0)
+                ' A null SavePrepago reads as False. Otherwise the stored 1 or 0 is converted to
+                ' a Boolean.
+                tempConfig.SavePrepago = If(Not IsDBNull(drConfig("SavePrepago")), CBool(drConfig("SavePrepago")), 0)
 
             Else
                 ' Only clears the local reference. The method still returns the untouched
@@ -204,7 +204,7 @@ Public Class CLS_ConfiguracionDAL
                 tempConfig.Encoding = CType(IIf(Not IsDBNull(drConfig("Encoding")), drConfig("Encoding"), 0), CLS_ConfiguracionInfo.eEncodingType)
                 tempConfig.AutomaticSendToMailPagos = CBool(IIf(drConfig("AutomaticSendToMailPagosCD").ToString().Trim().ToUpper() = "VERDADERO", True, False))
                 tempConfig.AutomaticSendToPrinterPagos = CBool(IIf(drConfig("AutomaticSendToPrinterPagosCD").ToString().Trim().ToUpper() = "VERDADERO", True, False))
-                tempConfig.SavePrepago = If(Not IsDBNull(drConfig("SavePrepago")), drConfig("SavePrepago") = True, 0)
+                tempConfig.SavePrepago = If(Not IsDBNull(drConfig("SavePrepago")), CBool(drConfig("SavePrepago")), 0)
                 tempConfig.Attemps = CInt(IIf(Not IsDBNull(drConfig("Attemps")), drConfig("Attemps"), 1))
             Else
                 tempConfig = Nothing
