@@ -177,9 +177,9 @@ Partial Public Class CLS_OperacionBAL
                     'el total nos se puede verificar para una prefactura
                     Dim total2 As Double = Math.Round(decMontoRelacionActual + decImpuestosTraslado - decImpuestosRetencion + decImporteLocalIeps - decImporteLocalRetencion - decDescuento, 2)
 
-                    ' Only an excess of the rebuilt total over the related amount is rejected; a
-                    ' related sum larger than the total passes.
-                    If total2 - Math.Round(dblMontoRelacionado, 2) > 0.09D Then
+                    ' A difference of more than 0.09 either way between the rebuilt total and the
+                    ' related amount is rejected.
+                    If Math.Abs(total2 - Math.Round(dblMontoRelacionado, 2)) > 0.09D Then
                         Throw New Exception(String.Format(p.a(917361242), total2, dblMontoRelacionado))
                     End If
                 End If
