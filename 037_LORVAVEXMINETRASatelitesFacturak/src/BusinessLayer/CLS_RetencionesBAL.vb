@@ -1024,6 +1024,7 @@ Namespace BusinessLayer
             'Obtener el Emisor 
             Dim compania As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL
             Dim emisorInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = compania.GetCompaniaInfo
+            RetencionInfo.Emisor.RFCEmisor = emisorInfo.Rfc
 
             Dim certificadoBal As New CLS_CertificadoBAL
             ' The certificate is chosen for the record's FechaExp. Its key, certificate and
@@ -1914,10 +1915,12 @@ Namespace BusinessLayer
                     m_IconPath = GetResourceIcon_Path("BtnTimbRet")
                     ' When the icon file is missing, the button is saved without an icon.
                     If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                         m_ButtonInfo.IconPath = m_IconPath
                     End If
                     ButonId = m_Button.Save(m_ButtonInfo)
+                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
+                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
                 End If
 
             End If
@@ -1967,11 +1970,13 @@ Namespace BusinessLayer
 
                     m_IconPath = GetResourceIcon_Path("BtnVerRPT")
                     If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                         m_ButtonInfo.IconPath = m_IconPath
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
+                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
+                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2000,11 +2005,13 @@ Namespace BusinessLayer
 
                     m_IconPath = GetResourceIcon_Path("BtnVerXML")
                     If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                         m_ButtonInfo.IconPath = m_IconPath
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
+                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
+                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2036,11 +2043,13 @@ Namespace BusinessLayer
 
                     m_IconPath = GetResourceIcon_Path("BtnCancelRet")
                     If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                         m_ButtonInfo.IconPath = m_IconPath
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
+                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
+                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2069,11 +2078,13 @@ Namespace BusinessLayer
 
                     m_IconPath = GetResourceIcon_Path("BtnExpXML")
                     If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                         m_ButtonInfo.IconPath = m_IconPath
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
+                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
+                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2102,11 +2113,13 @@ Namespace BusinessLayer
 
                     m_IconPath = GetResourceIcon_Path("BtnExpPDF")
                     If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                         m_ButtonInfo.IconPath = m_IconPath
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
+                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
+                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
                 End If
             End If
 
