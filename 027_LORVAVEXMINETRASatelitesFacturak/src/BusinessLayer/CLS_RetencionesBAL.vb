@@ -866,6 +866,7 @@ Public Class CLS_RetencionesBAL
 
         Dim legalEntidadBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL()
         Dim CompaniaInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = legalEntidadBAL.GetCompaniaInfo()
+        RetencionInfo.Emisor.RFCEmisor = CompaniaInfo.Rfc
 
         Dim CertificadoBAL As New CLS_CertificadoBAL()
         ' This uses the same date rule as emission: the certificate active on the receipt's
@@ -1539,10 +1540,10 @@ Public Class CLS_RetencionesBAL
                 ' otherwise the button is saved without IconPath.
                 SourceFileName = Me.CopyEmbeddedImage("menu_emision.png")
                 If Not String.IsNullOrEmpty(SourceFileName) AndAlso File.Exists(SourceFileName) Then
-                    ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     ButtonInfo.IconPath = SourceFileName
                 End If
                 IconGUID = ButtonBAL.Save(ButtonInfo)
+                ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
             End If
         End If
         Return True
@@ -1590,11 +1591,11 @@ Public Class CLS_RetencionesBAL
                 SourceFileName = Me.CopyEmbeddedImage("menu_emision.png")
                 If Not String.IsNullOrEmpty(SourceFileName) Then
                     If File.Exists(SourceFileName) Then
-                        ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
                         ButtonInfo.IconPath = SourceFileName
                     End If
                 End If
                 IconGUID = ButtonBAL.Save(ButtonInfo)
+                ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
             End If
 
             'Verificar la opcion excel
@@ -1626,10 +1627,10 @@ Public Class CLS_RetencionesBAL
 
                 SourceFileName = Me.CopyEmbeddedImage("17.png")
                 If Not String.IsNullOrEmpty(SourceFileName) AndAlso File.Exists(SourceFileName) Then
-                    ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     ButtonInfo.IconPath = SourceFileName
                 End If
                 IconGUID = ButtonBAL.Save(ButtonInfo)
+                ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
 
             End If
 
@@ -1659,10 +1660,10 @@ Public Class CLS_RetencionesBAL
                 ButtonInfo.ProcessType = CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.EVENT
                 SourceFileName = Me.CopyEmbeddedImage("semi_177.png")
                 If Not String.IsNullOrEmpty(SourceFileName) AndAlso File.Exists(SourceFileName) Then
-                    ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     ButtonInfo.IconPath = SourceFileName
                 End If
                 IconGUID = ButtonBAL.Save(ButtonInfo)
+                ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
 
             End If
 
@@ -1692,10 +1693,10 @@ Public Class CLS_RetencionesBAL
                 ButtonInfo.ProcessType = CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.EVENT
                 SourceFileName = Me.CopyEmbeddedImage("semi_178.png")
                 If Not String.IsNullOrEmpty(SourceFileName) AndAlso File.Exists(SourceFileName) Then
-                    ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     ButtonInfo.IconPath = SourceFileName
                 End If
                 IconGUID = ButtonBAL.Save(ButtonInfo)
+                ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
 
             End If
 
@@ -1725,10 +1726,10 @@ Public Class CLS_RetencionesBAL
                 ButtonInfo.ProcessType = CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.Process
                 SourceFileName = Me.CopyEmbeddedImage("semi_172.png")
                 If Not String.IsNullOrEmpty(SourceFileName) AndAlso File.Exists(SourceFileName) Then
-                    ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     ButtonInfo.IconPath = SourceFileName
                 End If
                 IconGUID = ButtonBAL.Save(ButtonInfo)
+                ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
 
             End If
 
@@ -1759,10 +1760,10 @@ Public Class CLS_RetencionesBAL
                 ButtonInfo.ProcessType = CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.Process
                 SourceFileName = Me.CopyEmbeddedImage("semi_173.png")
                 If Not String.IsNullOrEmpty(SourceFileName) AndAlso File.Exists(SourceFileName) Then
-                    ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
                     ButtonInfo.IconPath = SourceFileName
                 End If
                 IconGUID = ButtonBAL.Save(ButtonInfo)
+                ButtonBAL.UploadIconImageFile(IconGUID, SourceFileName, PROCNASA.[GLOBAL].gUsuario.Iniciales)
 
             End If
 
