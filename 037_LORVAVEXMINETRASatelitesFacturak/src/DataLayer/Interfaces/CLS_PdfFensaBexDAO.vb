@@ -113,7 +113,7 @@ Public Class CLS_PdfFensaBexDAO
                                     ' Verifico el directorio y el archivo Existe.
                                     If File.Exists(mPDFFileName) Then
                                         ' Abro el archivo TXT para que pueda ser leido.
-                                        mMasterReader = New StreamReader(mPDFFileName, System.Text.Encoding.Default)
+                                        mMasterReader = New StreamReader(mPDFFileName, System.Text.Encoding.UTF8)
                                         If Not mMasterReader Is Nothing Then ' Pudo abrir el archivo para leer.
                                             ' INICIO EL PROCESO DE IMPORTACION
                                             Dim mMasterData As New ArrayList ' Contiene las lineas del archivo.
