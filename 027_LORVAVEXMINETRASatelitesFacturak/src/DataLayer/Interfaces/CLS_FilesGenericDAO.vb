@@ -169,10 +169,10 @@ Public Class CLS_FilesGenericDAO
 
                                             With FacturaHeader
 
-                                                ' IIf evaluates both arguments, so GetRfcCompany()
-                                                ' and its database read run for every file even in
+                                                ' If evaluates only the chosen argument, so GetRfcCompany()
+                                                ' and its database read run only outside
                                                 ' MultiEmpresa mode, where field 2 is used.
-                                                .RfcEmisor = IIf(ConfigInfo.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(HeaderVariableArray, 2), GetRfcCompany())
+                                                .RfcEmisor = If(ConfigInfo.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(HeaderVariableArray, 2), GetRfcCompany())
                                                 .Version = GetStringValue(HeaderVariableArray, 1)
 
                                                 .TipoComprobante.Descripcion = GetStringValue(HeaderVariableArray, 3)
@@ -1335,9 +1335,9 @@ Public Class CLS_FilesGenericDAO
                                                     End If
 
                                                     .CuentaPago = GetStringValue(lineVariablesD, 3)
-                                                    ' IIf evaluates both arguments, so GetRfcCompany()
-                                                    ' runs for every P line even in MultiEmpresa mode.
-                                                    .EmisorRFC = IIf(ConfigInfo.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(lineVariablesD, 4), GetRfcCompany())
+                                                    ' If evaluates only the chosen argument, so GetRfcCompany()
+                                                    ' runs for every P line only outside MultiEmpresa mode.
+                                                    .EmisorRFC = If(ConfigInfo.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(lineVariablesD, 4), GetRfcCompany())
                                                     .RFC = GetStringValue(lineVariablesD, 5)
                                                     .RazonSocial = GetStringValue(lineVariablesD, 6)
                                                     .ReceptorEmail = GetStringValue(lineVariablesD, 7)
@@ -2125,7 +2125,7 @@ Public Class CLS_FilesGenericDAO
     ''' <returns></returns>
     Private Function GetRfcCompany() As String
 
-        ' Returns an empty string when no company record exists or the lookup throws. Each call
+        ' Returns an empty string when no company record exists; a failed lookup throws. Each call
         ' queries the database again.
         Dim responseString As String = String.Empty
 
@@ -2142,7 +2142,7 @@ Public Class CLS_FilesGenericDAO
 
         Catch ex As System.Exception
 
-            responseString = String.Empty
+            Throw
 
         End Try
 
