@@ -215,10 +215,10 @@ Public Class CLS_DigitalDocumentsDAL
                     LFieldValues.Add(New Common.DataLayer.CLS_FieldValues("FileFullName", .FileFullName, eBOOK.DataLayer.ModEnums.FieldType.Text))
                 End With
 
-                Dim Id As Integer = eBOOK.DataLayer.Functions.InsertinBook("Digital_Documentos", LFieldValues, Nothing, ConnectionString)
+                Response = eBOOK.DataLayer.Functions.InsertinBook("Digital_Documentos", LFieldValues, Nothing, ConnectionString)
                 ' The new Id must be stored before SaveFileData, because its UPDATE targets this
                 ' Id.
-                DocumentInfo.Id = Id
+                DocumentInfo.Id = Response
                 ' File contents are written in a separate statement after the insert. If reading
                 ' or writing the file fails, the inserted row remains and the wrapped exception
                 ' reaches the caller.
