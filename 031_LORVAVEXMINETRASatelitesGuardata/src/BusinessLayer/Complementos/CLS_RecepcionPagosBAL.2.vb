@@ -76,11 +76,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'TIMBRAR EL PAGO
@@ -114,11 +114,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'Boton de Reenviar Correo
@@ -152,11 +152,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'Actualizar Correo
@@ -285,13 +285,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        ' The icon upload receives the ProcessId of the previously saved button,
-                        ' or zero for the first one.
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'VER EL XML GUARDADO
@@ -323,11 +321,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'SUPRIMIR EL COMPROBANTE
@@ -361,11 +359,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End With
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'BOTON DE EXPORTAR XML'S
@@ -397,11 +395,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'BOTON DE EXPORTAR PDF
@@ -433,11 +431,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'ENVIAR A GUARDATA
@@ -477,11 +475,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
 
                     'Guardamos
                     If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then
-                        dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                         current.IconPath = ImageIconpath
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
+                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 Return True
