@@ -118,11 +118,11 @@ Namespace BusinessLayer
                         ' Without one, a failed insert (Id of 0) skips the attachment. "Or"
                         ' evaluates both sides, which is harmless here.
                         If Id > 0 Or Transaction IsNot Nothing Then
-                            ' String.Replace is ordinal and case-sensitive and replaces every
-                            ' ".xml" in the path. For example, "C:\in\A1.xml" is looked up as
+                            ' The swap ignores case and replaces every ".xml" in the path.
+                            ' For example, "C:\in\A1.xml" is looked up as
                             ' "C:\in\A1.pdf". When no sibling PDF exists, nothing is attached and
                             ' IdPDF keeps its value.
-                            If System.IO.File.Exists(FullFileNAme.Replace(".xml", ".pdf")) Then
+                            If System.IO.File.Exists(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)) Then
                                 ' The attachment is saved through its own object on the system
                                 ' connection string. Neither conn nor Transaction is handed to it.
                                 Dim BalFiles As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
@@ -133,8 +133,8 @@ Namespace BusinessLayer
                                 FileAttchInfo.ProgramSec = "GuardataPDF"
                                 ' Only the last segment after a backslash is kept. "C:\in\A1.xml"
                                 ' gives "A1.pdf".
-                                FileAttchInfo.FileName = FullFileNAme.Split("\"c).Last.Replace(".xml", ".pdf")
-                                FileAttchInfo.FileData = IO.File.ReadAllBytes(FullFileNAme.Replace(".xml", ".pdf"))
+                                FileAttchInfo.FileName = System.Text.RegularExpressions.Regex.Replace(FullFileNAme.Split("\"c).Last, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                                FileAttchInfo.FileData = IO.File.ReadAllBytes(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
                                 FileAttchInfo.ContentType = "PDF"
                                 Dim idPDF As Integer = BalFiles.Save(FileAttchInfo)
                                 If idPDF > 0 Then
@@ -184,15 +184,15 @@ Namespace BusinessLayer
                     'guardado del PDF
                     If Not String.IsNullOrEmpty(FullFileNAme) Then
                         If Id > 0 Or Transaction IsNot Nothing Then
-                            If System.IO.File.Exists(FullFileNAme.Replace(".xml", ".pdf")) Then
+                            If System.IO.File.Exists(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)) Then
                                 Dim BalFiles As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
                                 BalFiles.ConnectionString = CONFIG.SystemConnectionString
                                 Dim FileAttchInfo As New CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
                                 FileAttchInfo.AttachDate = Now.Date
                                 FileAttchInfo.IdSec = Id
                                 FileAttchInfo.ProgramSec = "GuardataPDF"
-                                FileAttchInfo.FileName = FullFileNAme.Split("\"c).Last.Replace(".xml", ".pdf")
-                                FileAttchInfo.FileData = IO.File.ReadAllBytes(FullFileNAme.Replace(".xml", ".pdf"))
+                                FileAttchInfo.FileName = System.Text.RegularExpressions.Regex.Replace(FullFileNAme.Split("\"c).Last, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                                FileAttchInfo.FileData = IO.File.ReadAllBytes(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
                                 FileAttchInfo.ContentType = "PDF"
                                 Dim idPDF As Integer = BalFiles.Save(FileAttchInfo)
                                 If idPDF > 0 Then
