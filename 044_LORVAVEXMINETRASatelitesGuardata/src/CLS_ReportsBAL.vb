@@ -84,7 +84,7 @@ Public Class CLS_ReportsBAL
         Catch ex As Exception
             ' The new message is prefixed with the name of the method that threw. The original
             ' exception is not attached as the inner exception.
-            Throw New Exception(String.Format(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message)))
+            Throw New Exception(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message))
         End Try
     End Function
 
@@ -128,7 +128,7 @@ Public Class CLS_ReportsBAL
             Return messageOut
 
         Catch ex As Exception
-            Throw New Exception(String.Format(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message)))
+            Throw New Exception(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message))
         End Try
     End Function
 
@@ -171,7 +171,7 @@ Public Class CLS_ReportsBAL
             Return messageOut
 
         Catch ex As Exception
-            Throw New Exception(String.Format(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message)))
+            Throw New Exception(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message))
         End Try
     End Function
 
@@ -211,7 +211,7 @@ Public Class CLS_ReportsBAL
             Return messageOut
 
         Catch ex As Exception
-            Throw New Exception(String.Format(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message)))
+            Throw New Exception(String.Format("{0}: {1}", ex.TargetSite.Name, ex.Message))
         End Try
     End Function
 
