@@ -73,6 +73,7 @@ Public Class CLS_Partidas_DAL
                 With item
                     ' Values arrive as Object and are converted on assignment. A column whose
                     ' value cannot convert to the property type throws.
+                    If Row.Table.Columns.Contains("NUM_DOC") AndAlso Not IsDBNull(Row("NUM_DOC")) Then .Id = Row("NUM_DOC")
                     If Not IsDBNull(Row("Clave")) Then .Clave = Row("Clave")
                     If Not IsDBNull(Row("Patente")) Then .Patente = Row("Patente")
                     If Not IsDBNull(Row("Pedimento")) Then .Pedimento = Row("Pedimento")
