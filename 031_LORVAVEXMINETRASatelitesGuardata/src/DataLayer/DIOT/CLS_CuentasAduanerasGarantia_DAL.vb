@@ -92,6 +92,7 @@ Namespace DataLayer.DIOT
                         ' Columns holding DBNull are skipped, so those properties keep the
                         ' defaults of a new entity. Every column named here must exist in the row,
                         ' or the indexer throws.
+                        If Row.Table.Columns.Contains("NUM_DOC") AndAlso Not IsDBNull(Row("NUM_DOC")) Then .Id = Row("NUM_DOC")
                         If Not IsDBNull(Row("Clave")) Then .Clave = Row("Clave")
                         If Not IsDBNull(Row("Patente")) Then .Patente = Row("Patente")
                         If Not IsDBNull(Row("Pedimento")) Then .Pedimento = Row("Pedimento")
