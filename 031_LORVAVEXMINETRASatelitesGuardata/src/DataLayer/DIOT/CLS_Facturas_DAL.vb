@@ -78,6 +78,7 @@ Public Class CLS_Facturas_DAL
                 With objReturn
                     ' Each DBNull column is skipped, so that property keeps whatever default
                     ' CLS_Facturas_Info gives it.
+                    If Row.Table.Columns.Contains("NUM_DOC") AndAlso Not IsDBNull(Row("NUM_DOC")) Then .Id = Row("NUM_DOC")
                     If Not IsDBNull(Row("Clave")) Then .Clave = Row("Clave")
                     If Not IsDBNull(Row("Patente")) Then .Patente = Row("Patente")
                     If Not IsDBNull(Row("Pedimento")) Then .Pedimento = Row("Pedimento")
