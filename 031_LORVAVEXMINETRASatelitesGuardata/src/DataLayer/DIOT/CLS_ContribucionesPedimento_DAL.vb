@@ -86,6 +86,10 @@ Namespace DataLayer.DIOT
                     With NegocioInfo
                         ' Every column read below must exist in the row, or the indexer throws. A
                         ' DBNull column leaves the matching property at its default value.
+                        If Row.Table.Columns.Contains("NUM_DOC") AndAlso Not IsDBNull(Row("NUM_DOC")) Then
+                            .Id = CInt(Row("NUM_DOC"))
+                        End If
+
                         If (Not IsDBNull(Row("Clave"))) Then
                             .Clave = CStr(Row("Clave"))
                         End If
