@@ -344,9 +344,9 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                                     ' The message carries the script that failed, for diagnosis.
                                     Throw New Exception(String.Format("Error: Al intentar ejecutar el siguiente script: {0}{1}{2}", query, vbCrLf, ex.Message))
                                 End Try
-                                ' The definition is inserted only after the column was added. If
-                                ' the ALTER fails, neither is written, and the next run tries both
-                                ' again.
+                                ' The definition is inserted only after the column was added or
+                                ' found already present. If the ALTER fails, neither is written,
+                                ' and the next run tries both again.
                                 .Insert()
                             End If
                         End With
