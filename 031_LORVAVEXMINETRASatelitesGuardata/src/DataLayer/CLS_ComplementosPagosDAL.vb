@@ -561,7 +561,8 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                 TmpEntity = New CLS_Pago
 
                 TmpEntity.Id = CInt(row.Item("NUM_DOC"))
-                ' CStr throws on DBNull, so every column read here must be non-null in the row.
+                ' CStr throws on DBNull, so every column read here must be non-null in the row,
+                ' except ComprobanteId and ComprobanteBookId, which read as "" when null.
                 TmpEntity.FechaPago = CStr(row.Item("FechaPago"))
                 TmpEntity.FormaDePagoP = CStr(row.Item("FormaDePagoP"))
                 TmpEntity.MonedaP = CStr(row.Item("MonedaP"))
