@@ -224,8 +224,6 @@ Namespace DataLayer
                 Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
-                Dim TotalTables As Integer = table.Rows.Count
-                Dim UnionMarkIndex As Integer = 1
 
                 For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
@@ -235,7 +233,6 @@ Namespace DataLayer
                         selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
                         selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento, OperationType from {0} where (num_doc>0)and(ReceptorRFC='{1}')", TableName, Funciones.sqlEscape(ClientRFC))
                     End If
-                    UnionMarkIndex += 1
                 Next
                 If String.IsNullOrEmpty(selectCmd) Then
                     Return New DataTable()
@@ -258,8 +255,6 @@ Namespace DataLayer
                 Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
-                Dim TotalTables As Integer = table.Rows.Count
-                Dim UnionMarkIndex As Integer = 1
 
                 Dim FechaInicial As DateTime = Fecha.AddHours(-1 * Fecha.Hour)
                 FechaInicial = FechaInicial.AddMinutes(-1 * FechaInicial.Minute)
@@ -282,7 +277,6 @@ Namespace DataLayer
                         selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
                         selectCmd += String.Format("select NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,isPaid, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento from {0} where (num_doc>0) and (InvoiceDate between '{1}' and '{2}')", TableName, FechaInicio_str, FechaFinal_str)
                     End If
-                    UnionMarkIndex += 1
                 Next
                 If String.IsNullOrEmpty(selectCmd) Then
                     Return New DataTable()
@@ -309,8 +303,6 @@ Namespace DataLayer
                 Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
-                Dim TotalTables As Integer = table.Rows.Count
-                Dim UnionMarkIndex As Integer = 1
 
                 For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
@@ -319,7 +311,6 @@ Namespace DataLayer
                         selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
                         selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (ClaveCliente='{1}')", TableName, Funciones.sqlEscape(ClaveCliente))
                     End If
-                    UnionMarkIndex += 1
                 Next
                 If String.IsNullOrEmpty(selectCmd) Then
                     Return New DataTable()
@@ -371,8 +362,6 @@ Namespace DataLayer
                 Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
-                Dim TotalTables As Integer = table.Rows.Count
-                Dim UnionMarkIndex As Integer = 1
 
                 For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
@@ -381,7 +370,6 @@ Namespace DataLayer
                         selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
                         selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl, NoDeOrden, NoRemision, isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, ClaveCliente, Departamento FROM {0} WHERE (num_doc>0) AND (RECEPTORRFC='{1}')", TableName, Funciones.sqlEscape(RFCCliente))
                     End If
-                    UnionMarkIndex += 1
                 Next
                 If String.IsNullOrEmpty(selectCmd) Then
                     Return New DataTable()
@@ -404,8 +392,6 @@ Namespace DataLayer
                 Dim table As DataTable = ExecuteDatatable(sql, Nothing, Nothing)
                 Dim selectCmd As String = ""
                 Dim Union As String = "UNION"
-                Dim TotalTables As Integer = table.Rows.Count
-                Dim UnionMarkIndex As Integer = 1
 
                 For Each row As DataRow In table.Rows
                     Dim BookId As Integer = row("cve_bloq")
@@ -415,7 +401,6 @@ Namespace DataLayer
                         selectCmd &= IIf(selectCmd <> "", String.Format("{0} {1} {0}", vbCrLf, Union), "")
                         selectCmd += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl,isCancelled,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento from {0} where (num_doc>0)and(FolioNumber='{1}')", TableName, FolioNumber)
                     End If
-                    UnionMarkIndex += 1
                 Next
                 If String.IsNullOrEmpty(selectCmd) Then
                     Return New DataTable()
