@@ -171,7 +171,7 @@ Public Class CLS_FilesGenericDAO
 
                                                 ' If evaluates only the chosen argument, so GetRfcCompany()
                                                 ' and its database read run only outside
-                                                ' MultiEmpresa mode, where field 2 is used.
+                                                ' MultiEmpresa mode; in MultiEmpresa mode field 2 is used.
                                                 .RfcEmisor = If(ConfigInfo.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(HeaderVariableArray, 2), GetRfcCompany())
                                                 .Version = GetStringValue(HeaderVariableArray, 1)
 
