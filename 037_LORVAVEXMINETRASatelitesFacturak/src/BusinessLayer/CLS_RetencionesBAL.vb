@@ -1918,9 +1918,7 @@ Namespace BusinessLayer
                         m_ButtonInfo.IconPath = m_IconPath
                     End If
                     ButonId = m_Button.Save(m_ButtonInfo)
-                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
-                    End If
+                    m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                 End If
 
             End If
@@ -1974,9 +1972,7 @@ Namespace BusinessLayer
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
-                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
-                    End If
+                    m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2009,9 +2005,7 @@ Namespace BusinessLayer
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
-                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
-                    End If
+                    m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2047,9 +2041,7 @@ Namespace BusinessLayer
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
-                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
-                    End If
+                    m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2082,9 +2074,7 @@ Namespace BusinessLayer
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
-                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
-                    End If
+                    m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                 End If
 
                 m_ButtonInfo = New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_ButtonInfo()
@@ -2117,9 +2107,7 @@ Namespace BusinessLayer
                     End If
 
                     ButonId = m_Button.Save(m_ButtonInfo)
-                    If Not String.IsNullOrEmpty(m_IconPath) AndAlso File.Exists(m_IconPath) Then
-                        m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
-                    End If
+                    m_Button.UploadIconImageFile(ButonId, m_IconPath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                 End If
             End If
 

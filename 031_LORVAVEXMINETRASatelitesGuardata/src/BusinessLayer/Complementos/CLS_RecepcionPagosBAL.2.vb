@@ -80,7 +80,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'TIMBRAR EL PAGO
@@ -118,7 +118,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'Boton de Reenviar Correo
@@ -156,7 +156,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'Actualizar Correo
@@ -289,7 +289,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'VER EL XML GUARDADO
@@ -325,7 +325,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'SUPRIMIR EL COMPROBANTE
@@ -363,7 +363,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'BOTON DE EXPORTAR XML'S
@@ -399,7 +399,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'BOTON DE EXPORTAR PDF
@@ -435,7 +435,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 'ENVIAR A GUARDATA
@@ -479,7 +479,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.Compleme
                     End If
                     'Almacena la informacion
                     ProcessId = dbButtons.Save(current)
-                    If Not String.IsNullOrEmpty(ImageIconpath) AndAlso IO.File.Exists(ImageIconpath) Then dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
+                    dbButtons.UploadIconImageFile(ProcessId, ImageIconpath, gUsuario.Iniciales)
                 End If
 
                 Return True

@@ -66,9 +66,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
-                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
-                End If
+                certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -101,9 +99,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
-                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
-                End If
+                certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -135,9 +131,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
-                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
-                End If
+                certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -169,9 +163,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
-                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
-                End If
+                certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
             End If
 
             conf = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -207,9 +199,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                     conf.IconPath = IconPath
                 End If
                 rcsId = certifierBal.Save(conf)
-                If Not String.IsNullOrEmpty(IconPath) AndAlso File.Exists(IconPath) Then
-                    certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
-                End If
+                certifierBal.UploadIconImageFile(rcsId, IconPath, gUsuario.Iniciales)
             Else
                 ' Unlike the other four buttons, enabled invoice buttons are rewritten on every
                 ' call. Every match, not just the first, gets parameters that follow the current

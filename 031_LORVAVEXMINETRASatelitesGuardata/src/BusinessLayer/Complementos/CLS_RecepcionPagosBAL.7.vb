@@ -317,7 +317,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
-                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
+                eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -362,7 +362,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
-                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
+                eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -408,7 +408,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
-                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
+                eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -454,7 +454,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
-                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
+                eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
@@ -500,7 +500,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End If
 
                 ButtonNewID = eBusinessLayer.Save(eButtonFold)
-                If Not String.IsNullOrEmpty(ImagePath) AndAlso File.Exists(ImagePath) Then eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
+                eBusinessLayer.UploadIconImageFile(ButtonNewID, ImagePath, gUsuario.Iniciales)
             End If
 
             '--------------------------------------------------------------------------------------
