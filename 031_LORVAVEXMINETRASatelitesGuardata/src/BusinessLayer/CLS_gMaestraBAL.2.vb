@@ -122,7 +122,8 @@ Namespace BusinessLayer
                             ' For example, "C:\in\A1.xml" is looked up as
                             ' "C:\in\A1.pdf". When no sibling PDF exists, nothing is attached and
                             ' IdPDF keeps its value.
-                            If System.IO.File.Exists(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)) Then
+                            Dim PdfFileName As String = System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                            If System.IO.File.Exists(PdfFileName) Then
                                 ' The attachment is saved through its own object on the system
                                 ' connection string. Neither conn nor Transaction is handed to it.
                                 Dim BalFiles As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
@@ -133,8 +134,8 @@ Namespace BusinessLayer
                                 FileAttchInfo.ProgramSec = "GuardataPDF"
                                 ' Only the last segment after a backslash is kept. "C:\in\A1.xml"
                                 ' gives "A1.pdf".
-                                FileAttchInfo.FileName = System.Text.RegularExpressions.Regex.Replace(FullFileNAme.Split("\"c).Last, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                                FileAttchInfo.FileData = IO.File.ReadAllBytes(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
+                                FileAttchInfo.FileName = PdfFileName.Split("\"c).Last
+                                FileAttchInfo.FileData = IO.File.ReadAllBytes(PdfFileName)
                                 FileAttchInfo.ContentType = "PDF"
                                 Dim idPDF As Integer = BalFiles.Save(FileAttchInfo)
                                 If idPDF > 0 Then
@@ -184,15 +185,16 @@ Namespace BusinessLayer
                     'guardado del PDF
                     If Not String.IsNullOrEmpty(FullFileNAme) Then
                         If Id > 0 Or Transaction IsNot Nothing Then
-                            If System.IO.File.Exists(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)) Then
+                            Dim PdfFileName As String = System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                            If System.IO.File.Exists(PdfFileName) Then
                                 Dim BalFiles As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
                                 BalFiles.ConnectionString = CONFIG.SystemConnectionString
                                 Dim FileAttchInfo As New CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
                                 FileAttchInfo.AttachDate = Now.Date
                                 FileAttchInfo.IdSec = Id
                                 FileAttchInfo.ProgramSec = "GuardataPDF"
-                                FileAttchInfo.FileName = System.Text.RegularExpressions.Regex.Replace(FullFileNAme.Split("\"c).Last, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                                FileAttchInfo.FileData = IO.File.ReadAllBytes(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
+                                FileAttchInfo.FileName = PdfFileName.Split("\"c).Last
+                                FileAttchInfo.FileData = IO.File.ReadAllBytes(PdfFileName)
                                 FileAttchInfo.ContentType = "PDF"
                                 Dim idPDF As Integer = BalFiles.Save(FileAttchInfo)
                                 If idPDF > 0 Then

@@ -462,15 +462,16 @@ Partial Public Class CLS_gMaestraBAL
 					' e.g. "C:\in\A1.xml" gives path "C:\in\A1.pdf" and stored name "A1.pdf". The
 					' swap ignores case.
 					If nId > 0 Or Transaction IsNot Nothing Then
-						If System.IO.File.Exists(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)) Then
+						Dim PdfFileName As String = System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+						If System.IO.File.Exists(PdfFileName) Then
 							Dim oFileAttachBal As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
 							oFileAttachBal.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
 							Dim oFileAttachInfo As New CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
 							oFileAttachInfo.AttachDate = Now.Date
 							oFileAttachInfo.IdSec = nId
 							oFileAttachInfo.ProgramSec = "GuardataPDF"
-							oFileAttachInfo.FileName = System.Text.RegularExpressions.Regex.Replace(FullFileNAme.Split("\"c).Last, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-							oFileAttachInfo.FileData = IO.File.ReadAllBytes(System.Text.RegularExpressions.Regex.Replace(FullFileNAme, "\.xml", ".pdf", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
+							oFileAttachInfo.FileName = PdfFileName.Split("\"c).Last
+							oFileAttachInfo.FileData = IO.File.ReadAllBytes(PdfFileName)
 							oFileAttachInfo.ContentType = "PDF"
 							Dim nFileId As Integer = oFileAttachBal.Save(oFileAttachInfo)
 							' IdPDF changes only when the attachment save returns a positive ID;
