@@ -32,10 +32,7 @@ Public Class CheckUpdateProductsFile
                 Try
                     ' A failed download is only logged, and the read below then uses whatever copy
                     ' is already on disk.
-                    Dim tempFile As String = FileFullName & ".tmp"
-                    WC.DownloadFile(UrlFile, tempFile)
-                    IO.File.Copy(tempFile, FileFullName, True)
-                    IO.File.Delete(tempFile)
+                    DownloadCatalog(WC)
                 Catch ex As Exception
                     Logs.FileLog.Save($"Download Productos: {ex.Message} | {UrlFile} | {FileFullName}")
                 End Try
@@ -80,10 +77,7 @@ Public Class CheckUpdateProductsFile
 
         Using WC As New WebClient
             Try
-                Dim tempFile As String = FileFullName & ".tmp"
-                WC.DownloadFile(UrlFile, tempFile)
-                IO.File.Copy(tempFile, FileFullName, True)
-                IO.File.Delete(tempFile)
+                DownloadCatalog(WC)
             Catch ex As Exception
                 Logs.FileLog.Save($"Download Productos: {ex.Message} | {UrlFile} | {FileFullName}")
             End Try
@@ -112,10 +106,7 @@ Public Class CheckUpdateProductsFile
 
         Using WC As New WebClient
             Try
-                Dim tempFile As String = FileFullName & ".tmp"
-                WC.DownloadFile(UrlFile, tempFile)
-                IO.File.Copy(tempFile, FileFullName, True)
-                IO.File.Delete(tempFile)
+                DownloadCatalog(WC)
             Catch ex As Exception
                 Logs.FileLog.Save($"Download Productos: {ex.Message} | {UrlFile} | {FileFullName}")
             End Try
@@ -132,6 +123,17 @@ Public Class CheckUpdateProductsFile
         Return products.Find(Function(x) x.Name.ToUpper.Equals([module].Name.ToUpper) AndAlso x.Version.Equals([module].Version))
 
     End Function
+
+    ''' <summary>
+    ''' The catalog is downloaded to a temporary file first, so a failed download leaves the copy on
+    ''' disk as it was.
+    ''' </summary>
+    Private Sub DownloadCatalog(WC As WebClient)
+        Dim tempFile As String = FileFullName & ".tmp"
+        WC.DownloadFile(UrlFile, tempFile)
+        IO.File.Copy(tempFile, FileFullName, True)
+        IO.File.Delete(tempFile)
+    End Sub
 
 End Class
 End Namespace
