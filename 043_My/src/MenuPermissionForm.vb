@@ -202,7 +202,7 @@ Public NotInheritable Class MenuPermissionForm
 	''' </summary>
     Private Sub btnAbrirFoto_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAbrirFotoM.Click
         Try
-            Dim dlg_openFile As OpenFileDialog = New OpenFileDialog()
+            Using dlg_openFile As OpenFileDialog = New OpenFileDialog()
             dlg_openFile.Title = "Selecciones la imagen del ícono."
             ' Only .bmp and .ico files are offered in the dialog.
             dlg_openFile.Filter = "Archivos Bitmap (*.bmp)|*.bmp|Iconos Microsoft (*.ico)|*.ico"
@@ -210,6 +210,7 @@ Public NotInheritable Class MenuPermissionForm
                 Me.txtNombreImagen.Text = dlg_openFile.FileName
                 DatabaseHelpers.ApplyWindowIcon(Me.txtNombreImagen.Text, Me.PicBox1)
             End If
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Format("Ha ocurrido un error en la selección de imagen. " & vbCrLf & "Error: {0}", ex.Message))
         End Try
@@ -222,6 +223,7 @@ Public NotInheritable Class MenuPermissionForm
         ' Whether an entry was set before the click decides bEditing. The entry is drawn on panelN
         ' only when bEditing is False, and only when a panel was set.
         Dim bEditing As Boolean = True
+        Dim bSaved As Boolean = False
 
         Try
 
@@ -286,6 +288,7 @@ Public NotInheritable Class MenuPermissionForm
                             .BuildPopup(Me.panelN, Me.GetSavedLocation())
                         End If
 
+                        bSaved = True
                         MessageBox.Show("Proceso realizado satisfactoriamente.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         MyBase.Dispose()
                     End If
@@ -295,6 +298,10 @@ Public NotInheritable Class MenuPermissionForm
 
         Catch ex As Exception
             MessageBox.Show(String.Format("Función: {0}" & vbCrLf & "Error: {1}", ex.TargetSite.Name, ex.Message), "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not bEditing AndAlso Not bSaved Then
+                CLS_DatosMenu = Nothing
+            End If
         End Try
     End Sub
 
