@@ -182,7 +182,7 @@ Public NotInheritable Class MenuProfile
 
             lnIDPrimerSistema = SistemaMenu
 
-            SetRootMenuId(CInt(IIf(IsDBNull(dt.Rows(0)("NumMenusSistema")), 0, dt.Rows(0)("NumMenusSistema"))))
+            SetRootMenuId(CInt(If(Not dt.Columns.Contains("NumMenusSistema") OrElse IsDBNull(dt.Rows(0)("NumMenusSistema")), 0, dt.Rows(0)("NumMenusSistema"))))
 
             For lnCont = 1 To lnNumRows
 
@@ -308,8 +308,8 @@ Public NotInheritable Class MenuProfile
             qry = ResourceStrings.GetString(589869437) & lsSistema & "', '" & [GLOBAL].gUsuario.Iniciales & ResourceStrings.GetString(589869505)
 
             For lnCont = 1 To lsMenu.Length
-                qry = qry & ResourceStrings.GetString(589869538) & lsMenu(lnCont - 1).GetOptionInfo().MenuId & ResourceStrings.GetString(589866670) & lsMenu(lnCont - 1).GetOptionInfo().LongDescription _
-                            & ResourceStrings.GetString(589866799) & lnCont & ResourceStrings.GetString(589866670) & lasDescriptions(lnCont - 1) & ResourceStrings.GetString(589869150)
+                qry = qry & ResourceStrings.GetString(589869538) & lsMenu(lnCont - 1).GetOptionInfo().MenuId & ResourceStrings.GetString(589866670) & Replace(lsMenu(lnCont - 1).GetOptionInfo().LongDescription, "'", "''") _
+                            & ResourceStrings.GetString(589866799) & lnCont & ResourceStrings.GetString(589866670) & Replace(lasDescriptions(lnCont - 1), "'", "''") & ResourceStrings.GetString(589869150)
             Next
 
             lnItemsEliminados = SqlHelper.ExecuteNonQuery(qry, [GLOBAL].CONFIG.CONN_STRING_SIST)
@@ -329,8 +329,8 @@ Public NotInheritable Class MenuProfile
             qry = ResourceStrings.GetString(589869213) & lsSistema & ResourceStrings.GetString(589869261) & Me.GetProfileId() & ResourceStrings.GetString(589869283) & Me.GetProfileId() & ResourceStrings.GetString(589865374)
 
             For lnCont = 1 To lsMenu.Length
-                qry = qry & ResourceStrings.GetString(589869843) & Me.GetProfileId() & ResourceStrings.GetString(589866790) & lsMenu(lnCont - 1).GetOptionInfo().MenuId & ResourceStrings.GetString(589866670) & lsMenu(lnCont - 1).GetOptionInfo().LongDescription _
-                            & ResourceStrings.GetString(589866799) & lnCont & ResourceStrings.GetString(589866670) & lasDescriptions(lnCont - 1) & ResourceStrings.GetString(589869150)
+                qry = qry & ResourceStrings.GetString(589869843) & Me.GetProfileId() & ResourceStrings.GetString(589866790) & lsMenu(lnCont - 1).GetOptionInfo().MenuId & ResourceStrings.GetString(589866670) & Replace(lsMenu(lnCont - 1).GetOptionInfo().LongDescription, "'", "''") _
+                            & ResourceStrings.GetString(589866799) & lnCont & ResourceStrings.GetString(589866670) & Replace(lasDescriptions(lnCont - 1), "'", "''") & ResourceStrings.GetString(589869150)
             Next
 
             lnItemsEliminados = SqlHelper.ExecuteNonQuery(qry, [GLOBAL].CONFIG.CONN_STRING_SIST)
@@ -343,7 +343,7 @@ Public NotInheritable Class MenuProfile
 
     Public Function InsertAuditRecord(nAccion As Integer, sTexto As String, MenID As Integer, longDesc As String, lnpos As Integer, nEstado As Integer) As Integer
         Try
-            Return SqlHelper.ExecuteNonQuery(ResourceStrings.GetString(589869990) & lnIDPrimerSistema & ResourceStrings.GetString(589866670) & lsSistema & ResourceStrings.GetString(589866799) & MenID & ResourceStrings.GetString(589866670) & longDesc & ResourceStrings.GetString(589866799) & lnpos & ResourceStrings.GetString(589866790) & nAccion & ResourceStrings.GetString(589869641) & [GLOBAL].gUsuario.Iniciales & "', '" & sTexto & ResourceStrings.GetString(589866799) & nEstado & ResourceStrings.GetString(589869654), [GLOBAL].CONFIG.CONN_STRING_SIST)
+            Return SqlHelper.ExecuteNonQuery(ResourceStrings.GetString(589869990) & lnIDPrimerSistema & ResourceStrings.GetString(589866670) & Replace(lsSistema, "'", "''") & ResourceStrings.GetString(589866799) & MenID & ResourceStrings.GetString(589866670) & Replace(longDesc, "'", "''") & ResourceStrings.GetString(589866799) & lnpos & ResourceStrings.GetString(589866790) & nAccion & ResourceStrings.GetString(589869641) & Replace([GLOBAL].gUsuario.Iniciales, "'", "''") & "', '" & Replace(sTexto, "'", "''") & ResourceStrings.GetString(589866799) & nEstado & ResourceStrings.GetString(589869654), [GLOBAL].CONFIG.CONN_STRING_SIST)
         Catch ex As Exception
             MessageBox.Show(ResourceStrings.GetString(589869677) & ex.Message, "Error de conexión", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return -1
@@ -361,7 +361,7 @@ Public NotInheritable Class MenuProfile
 
     Public Function UpdateMenuValue(sValor As String, MenID As Integer, lnpos As Integer) As Integer
         Try
-            Return SqlHelper.ExecuteNonQuery(ResourceStrings.GetString(589860106) & sValor & ResourceStrings.GetString(589860159) & lnIDPrimerSistema & ResourceStrings.GetString(589860164) & MenID & ResourceStrings.GetString(589871066) & lnpos & ResourceStrings.GetString(589865374), [GLOBAL].CONFIG.CONN_STRING_SIST)
+            Return SqlHelper.ExecuteNonQuery(ResourceStrings.GetString(589860106) & Replace(sValor, "'", "''") & ResourceStrings.GetString(589860159) & lnIDPrimerSistema & ResourceStrings.GetString(589860164) & MenID & ResourceStrings.GetString(589871066) & lnpos & ResourceStrings.GetString(589865374), [GLOBAL].CONFIG.CONN_STRING_SIST)
         Catch ex As Exception
             MessageBox.Show(ResourceStrings.GetString(589860176) & ex.Message, "Error de conexión", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return -1
@@ -379,7 +379,7 @@ Public NotInheritable Class MenuProfile
 
     Public Shared Function LoadNamedTable(sCampo As String, sValor As String) As DataTable
         Try
-            Dim dt As DataTable = ExecuteDatatable(ResourceStrings.GetString(589860347) & sCampo & ResourceStrings.GetString(589859875) & sValor & ResourceStrings.GetString(589859916), [GLOBAL].CONFIG.CONN_STRING_SIST)
+            Dim dt As DataTable = ExecuteDatatable(ResourceStrings.GetString(589860347) & sCampo & ResourceStrings.GetString(589859875) & Replace(sValor, "'", "''") & ResourceStrings.GetString(589859916), [GLOBAL].CONFIG.CONN_STRING_SIST)
             dt.TableName = ResourceStrings.GetString(589859922)
             Return dt
         Catch ex As Exception
@@ -396,7 +396,7 @@ Public NotInheritable Class MenuProfile
 
         Try
             For lnCont = 1 To asCodigos.Length
-                dtParcial = ExecuteDatatable(ResourceStrings.GetString(589860014) & lnCont & ResourceStrings.GetString(589860000) & asCodigos(lnCont - 1) & ResourceStrings.GetString(589860068) & sValor & ResourceStrings.GetString(589859916), [GLOBAL].CONFIG.CONN_STRING_SIST)
+                dtParcial = ExecuteDatatable(ResourceStrings.GetString(589860014) & lnCont & ResourceStrings.GetString(589860000) & Replace(asCodigos(lnCont - 1), "'", "''") & ResourceStrings.GetString(589860068) & Replace(sValor, "'", "''") & ResourceStrings.GetString(589859916), [GLOBAL].CONFIG.CONN_STRING_SIST)
                 If lnCont = 1 Then
                     dtTotal = dtParcial.Clone()
                 End If
