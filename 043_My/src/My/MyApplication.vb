@@ -125,10 +125,12 @@ Namespace My
                         _Nocodigomsg = LORVAVEX.EVRERA.Classes.CLS_LIC_LOCAL.LicenciaValida(LORVAVEX.EVRERA.GLOBAL.CONFIG, AppSettings.LicenseKey, CInt(CONFIG.LicenseCode), Banco, CuentaBancaria, VencimientoSoporte)
 
                         If Not (_Nocodigomsg = 0 Or _Nocodigomsg = 4) Then
-                            frmSplash.Dispose()
+                            frmSplash.Hide()
                             If result = 1 Or result = 2 Then 'Sí la información de la qlic se malogra en la BD
                                 MessageBox.Show("Cliente educativo, tomar en cuenta que artículos o publicaciones asistidos por computadora, base de datos o programas, aparecidos en libros, revistas, o similares impresos; éste sistema fue creado para exponer; la metodología Contable usada en Instituto Ejemplo, en sus facultades de Administración, Contaduría y/o Cualquier rama Conocida como CONTABLE, denominándola así TENEDURÍA DE LIBROS. Ésta aplicación fue creada con una base de datos extraída y modificada en la Ley del IVA, así como en el Libro SAT de Contadores Hacendarios." _
                                               , "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                frmSplash.Show()
+                                My.Application.DoEvents()
                             Else
                                 MessageBox.Show("Cliente educativo, la cuenta de este cliente ha sido desactivada temporalmente," +
                                              "por lo cual se ha cerrado la aplicación. Para reactivar la cuenta comunicarse al 5550100200 " _
@@ -183,7 +185,7 @@ Namespace My
                             End If
 
                             If (Not File.Exists(ResourceStrings.GetString(589884921))) Then
-                                File.AppendText(ResourceStrings.GetString(589884921))
+                                File.AppendText(ResourceStrings.GetString(589884921)).Close()
                             End If
 
                             Dim ADUser As CLS_ADUser_Info = LORVAVEX.EVRERA.BusinessLayer.CLS_ActiveDirectory.GetCurrentUser()
@@ -213,6 +215,7 @@ Namespace My
 
             Catch ex As Exception
                 MessageBox.Show(String.Format("No se puede iniciar el sistema. Contacte al proveedor. {0}", ex.Message))
+                e.Cancel = True
             End Try
 
         End Sub
