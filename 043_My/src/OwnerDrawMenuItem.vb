@@ -72,7 +72,7 @@ Public NotInheritable Class OwnerDrawMenuItem : Inherits MenuItem
         ' finds Selected even when it is combined with others, such as Focus.
         If InStr(e.State.ToString, DrawItemState.Selected.ToString) > 0 Then
             pincel = New SolidBrush(SystemColors.HighlightText)
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.ActiveCaption), e.Bounds)
+            e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, e.Bounds)
         Else
             pincel = New SolidBrush(SystemColors.MenuText)
         End If
