@@ -428,6 +428,11 @@ Public NotInheritable Class RecordPopup
                     Me.PANEL.Controls.Remove(lblTitulo)
                     Me.PANEL.Controls.Remove(pbIcono)
                     Me.PANEL.Controls.Remove(Me)
+                    Dim fntTitulo As Font = lblTitulo.Font
+                    lblTitulo.Dispose()
+                    fntTitulo.Dispose()
+                    pbIcono.Dispose()
+                    m_toltip.Dispose()
 
                     'eliminamos
                     MyBase.Dispose()
@@ -486,6 +491,7 @@ Public NotInheritable Class RecordPopup
 
             '-- mostramos dialogo
             __form.ShowDialog()
+            __form.Dispose()
 
         Catch ex As Exception
             MessageBox.Show(ResourceStrings.GetString(589867786) & ex.TargetSite.Name & vbNewLine & "Mensaje: " & ex.Message, ResourceStrings.GetString(589868540), MessageBoxButtons.OK, MessageBoxIcon.Error)
