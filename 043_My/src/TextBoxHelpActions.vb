@@ -253,7 +253,7 @@ Public NotInheritable Class TextBoxHelpActions
                 MsgBox(ResourceStrings.GetString(589871605))
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -317,7 +317,12 @@ Public NotInheritable Class TextBoxHelpActions
                     End If
                 End If
             End If
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            If selectedRow IsNot Nothing Then
+                field.Text = String.Empty
+                field.Tag = String.Empty
+            End If
         Finally
             connection.Dispose()
             adapter.Dispose()
