@@ -189,9 +189,9 @@ Public NotInheritable Class TrainingProjectForm
 
 		Try
 
-			' The status is compared as text against "1.5.3"; statuses above it only offer the
+			' The status is compared as a version against "1.5.3"; statuses above it only offer the
 			' videos page, and all others switch the project.
-			If GridView.GetFocusedRowCellValue(StatusColumn) > "1.5.3" Then
+			If CompareVersionText(CStr(GridView.GetFocusedRowCellValue(StatusColumn)), "1.5.3") > 0 Then
 				If MessageBox.Show(String.Format(MessagesResources.In_this_version__0__training_program_is_not_avaliable, "1.5.3"), MessagesResources.License, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
 					Dim MyFrmXvideos As New xVideos
@@ -250,8 +250,8 @@ Public NotInheritable Class TrainingProjectForm
 						_productInfo = (New CLS_ProductInfo With {.ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString}).GetEntityObject()
 
 
-						If _productInfo.EstuderVersion < "1.5.3" Then
-							If MessageBox.Show(String.Format(MessagesResources.Your_free_training_program_is_version__0__and_the_last_estuder_version_is__1____would_you_like_to_upgrade_now_Y_N, "1.5.3", _productInfo.EstuderVersion, "http://updates.example/Projects/eStuder/web/Links/ePublish.exe"), MessagesResources.eStuder_has_an_update, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+						If CompareVersionText(_productInfo.EstuderVersion, "1.5.3") < 0 Then
+							If MessageBox.Show(String.Format(MessagesResources.Your_free_training_program_is_version__0__and_the_last_estuder_version_is__1____would_you_like_to_upgrade_now_Y_N, _productInfo.EstuderVersion, "1.5.3", "http://updates.example/Projects/eStuder/web/Links/ePublish.exe"), MessagesResources.eStuder_has_an_update, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 								_projectBAL = New LORVAVEX.MINETRA.Chk_Net.BusinessLayer.CLS_Project
 								Dim _frmPro As New xFrmProgress(_projectBAL.ProgressTable)
 
@@ -305,6 +305,15 @@ Public NotInheritable Class TrainingProjectForm
 
 	End Sub
 
+	Private Shared Function CompareVersionText(ByVal left As String, ByVal right As String) As Integer
+		Dim leftVersion As Version = Nothing
+		Dim rightVersion As Version = Nothing
+		If Version.TryParse(left, leftVersion) AndAlso Version.TryParse(right, rightVersion) Then
+			Return leftVersion.CompareTo(rightVersion)
+		End If
+		Return String.CompareOrdinal(left, right)
+	End Function
+
 	Private Sub VideoLinkEdit_Click()
 
 		Try
@@ -312,7 +321,7 @@ Public NotInheritable Class TrainingProjectForm
 
 			Me.SetProgramMessage(MessagesResources.Opening_training_video)
 
-			Dim MyFrmXvideos As New xVideos
+			Using MyFrmXvideos As New xVideos
 
 			MyFrmXvideos.Text = MessagesResources.Opening_training_video
 
@@ -320,6 +329,8 @@ Public NotInheritable Class TrainingProjectForm
 			MyFrmXvideos.Url = GridView.GetFocusedRowCellDisplayText(VideoUrlColumn)
 
 			MyFrmXvideos.ShowDialog()
+
+			End Using
 
 		Catch ex As Exception
 
