@@ -43,10 +43,10 @@ Public Class TreeNodePermissionWriter
     End Sub
 
     Public Shared Function LoadPermissionTable(usuario As String) As DataTable
-        Dim cmd As System.Data.SqlClient.SqlCommand
-        Dim adap As System.Data.SqlClient.SqlDataAdapter
+        Dim cmd As System.Data.SqlClient.SqlCommand = Nothing
+        Dim adap As System.Data.SqlClient.SqlDataAdapter = Nothing
         Dim tb As New DataTable
-        Dim sconn As System.Data.SqlClient.SqlConnection
+        Dim sconn As System.Data.SqlClient.SqlConnection = Nothing
         Dim dt As DataTable = Nothing
         Try
             Dim sql As String = "Select * From Report WHERE Login = @Login"
@@ -64,6 +64,10 @@ Public Class TreeNodePermissionWriter
             dt = tb
         Catch ex As Exception
             MessageBox.Show("Error al leer listado de REPORTES " + ex.Message)
+        Finally
+            If adap IsNot Nothing Then adap.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If sconn IsNot Nothing Then sconn.Dispose()
         End Try
         Return dt
     End Function
