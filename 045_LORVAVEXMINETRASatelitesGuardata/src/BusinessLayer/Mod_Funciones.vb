@@ -402,10 +402,10 @@ Namespace BusinessLayer
                     If TemplateId < 0 Then
                         Throw New Exception("Ocurrió un problema por lo cual no se pudo crear la plantilla.")
                     End If
-                    ' The inner call uses the system connection string and False for Interno, not
-                    ' this overload's own arguments. The book name is checked for existence again
+                    ' The inner call receives this overload's own Interno and connection string
+                    ' arguments. The book name is checked for existence again
                     ' there.
-                    Return CreateBook(BookName, Description, IsForModule, TEMPLATE, False, [GLOBAL].CONFIG.SystemConnectionString)
+                    Return CreateBook(BookName, Description, IsForModule, TEMPLATE, Interno, ConnectionString)
                 Else
                     Throw New Exception("Ya existe un book con ese nombre.")
                 End If
@@ -901,7 +901,7 @@ Namespace BusinessLayer
                 ' the book's numeric id instead, for example "AF4-12" for book 12 with no suffix.
                 Dim helpId = helpModel.GetHelpId(String.Format("AYUDA-{0}{1}", bookName, sufix))
                 Dim bookInfo = New CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBook(bookName)
-                If helpInfo Is Nothing OrElse helpInfo.Id > 0 Then
+                If bookInfo Is Nothing Then
                     Throw New Exception("No existe info de la entidad del book")
                 End If
                 Dim newEntity As New CLS_TabEstInfo() With {
