@@ -77,9 +77,10 @@ Namespace DataLayer
                 btn.MinetraOptionType = CLS_OptionTypeInfo.eMinetraElement.Dash
                 btn.Enabled = True
                 iconPath = GetResourceIconPath(iconName, btn.IconPath)
+                Dim isNewIcon As Boolean = iconPath <> btn.IconPath
                 btn.IconPath = iconPath
                 newId = BtnBAL.Save(btn)
-                If iconPath <> btn.IconPath Then
+                If isNewIcon Then
                     BtnBAL.UploadIconImageFile(newId, iconPath, gUsuario.Iniciales)
                 End If
 
