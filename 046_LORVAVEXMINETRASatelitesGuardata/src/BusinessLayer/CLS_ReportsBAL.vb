@@ -121,7 +121,7 @@ Namespace BusinessLayer
             Catch ex As Exception
                 ' Only the failing method's name and the message are carried into the new
                 ' exception.
-                Throw New Exception(String.Format($"{ex.TargetSite.Name}: {ex.Message}"))
+                Throw New Exception($"{ex.TargetSite.Name}: {ex.Message}")
             End Try
 
         End Function
@@ -191,7 +191,7 @@ Namespace BusinessLayer
                 Return result
 
             Catch ex As Exception
-                Throw New Exception(String.Format($"{ex.TargetSite.Name}: {ex.Message}"))
+                Throw New Exception($"{ex.TargetSite.Name}: {ex.Message}")
             End Try
 
         End Function
@@ -255,7 +255,7 @@ Namespace BusinessLayer
                 Return result
 
             Catch ex As Exception
-                Throw New Exception(String.Format($"{ex.TargetSite.Name}: {ex.Message}"))
+                Throw New Exception($"{ex.TargetSite.Name}: {ex.Message}")
             End Try
 
         End Function
@@ -305,7 +305,7 @@ Namespace BusinessLayer
                 Return result
 
             Catch ex As Exception
-                Throw New Exception(String.Format($"{ex.TargetSite.Name}: {ex.Message}"))
+                Throw New Exception($"{ex.TargetSite.Name}: {ex.Message}")
             End Try
 
         End Function
