@@ -65,7 +65,8 @@ Namespace BusinessLayer
                 ' treated as existing and sent to Update.
                 If (DataInfo.Id = 0) Then
                     'Insert
-                    Return (DataInfo.Id = VisorSATDAL.Insert(DataInfo))
+                    DataInfo.Id = VisorSATDAL.Insert(DataInfo)
+                    Return (DataInfo.Id)
                 Else
                     'Update
                     Return (VisorSATDAL.Update(DataInfo))
