@@ -72,7 +72,9 @@ Public Class CLS_ActiveDirectory
         Using context As New PrincipalContext(ContextType.Domain)
             ' Uses the identity the current thread runs as. The result is Nothing if that
             ' principal is not a user object.
-            Return GetUserInfo(UserPrincipal.Current)
+            Using user As UserPrincipal = UserPrincipal.Current
+                Return GetUserInfo(user)
+            End Using
         End Using
     End Function
 
