@@ -5,7 +5,7 @@ Namespace BusinessLayer
 Public Class CLS_AlphaNumericCodes
     ''' <summary>
     ''' Increments a code of 0-9 and A-Z from the rightmost position, carrying left. For example,
-    ''' "A9" gives "AA" and "0Y" gives "10".
+    ''' "A9" gives "AA" and "0Z" gives "10".
     ''' </summary>
     Public Shared Function GetNextCode36(ActualCode As String) As String
         Dim nextCode As String = String.Empty
@@ -18,11 +18,11 @@ Public Class CLS_AlphaNumericCodes
         For i As Integer = ActualCode.Length - 1 To 0 Step -1
             Dim newDigit As Integer = DigitFromChar(ActualCode(i)) + 1
 
-            If newDigit >= 35 Then
+            If newDigit >= 36 Then
                 'retornar a cero y pasar a la izquierda como overflow
                 If i = 0 Then
                     'agregar posicion si se es recorre a la izquierda
-                    nextCode = "1" + nextCode
+                    nextCode = "10" + nextCode
                 Else
                     nextCode = "0" + nextCode
                 End If
