@@ -507,7 +507,7 @@ Public Class CLS_ConfigCorp
     End Function
 
     Private Shared Function DB_SistemaConnectionString(server As String, database As String)
-        Return String.Format("server={0};database={1};Integrated Security=true", database, server)
+        Return String.Format("server={0};database={1};Integrated Security=true", server, database)
     End Function
 
     ''' <summary>
