@@ -60,9 +60,9 @@ Public Class CLS_DateTime
         Dim formats As String()
         Dim date_result As DateTime
         Try
-            formats = New [String]() {"d/M/yyyy", "d-M-yyyy", "d.M.yyyy", "yyyy-M-d", "yyyy.M.d", "yyyy-d-M", "yyyy.d.M", "dd/mm/yyyy", "dd-mm-yyyy", "dd.mm.yyyy"}
+            formats = New [String]() {"d/M/yyyy", "d-M-yyyy", "d.M.yyyy", "yyyy-M-d", "yyyy.M.d", "yyyy-d-M", "yyyy.d.M", "dd/MM/yyyy", "dd-MM-yyyy", "dd.MM.yyyy"}
             date_result = DateTime.ParseExact(DateString, formats, System.Globalization.CultureInfo.CurrentCulture, Globalization.DateTimeStyles.None)
-            date_result = date_result.ToString(GetCurrentDateFormats())
+            date_result = date_result.Date
 
             Return date_result
         Catch ex As Exception
@@ -84,7 +84,7 @@ Public Class CLS_DateTime
             key368 = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\International", False)
             Dim shortDatePattern As String = String.Empty
             If key368 IsNot Nothing Then
-                shortDatePattern = key368.GetValue("sShortDate", 0)
+                shortDatePattern = CStr(key368.GetValue("sShortDate", String.Empty))
                 key368.Close()
             End If
 
