@@ -69,7 +69,7 @@ Public Class CLS_Email
         ' Start and end are converted to UTC and written as 8 date digits, a literal T, 6 time
         ' digits and a literal Z. The Z tells calendar clients the time is UTC.
         strBuffer.AppendLine(String.Format("DTSTART:{0:yyyyMMddTHHmmssZ}", StartDate.ToUniversalTime()))
-        strBuffer.AppendLine(String.Format("DTSTAMP:{0:yyyyMMddTHHmmssZ}", DateTime.SpecifyKind(DateAndTime.Now, DateTimeKind.Utc)))
+        strBuffer.AppendLine(String.Format("DTSTAMP:{0:yyyyMMddTHHmmssZ}", DateTime.UtcNow))
         strBuffer.AppendLine(String.Format("DTEND:{0:yyyyMMddTHHmmssZ}", EndDate.ToUniversalTime()))
         strBuffer.AppendLine(String.Format("LOCATION: {0}", Location))
         ' A fresh UID on every call makes each invitation a separate calendar event, so sending
@@ -84,7 +84,7 @@ Public Class CLS_Email
         strBuffer.AppendLine(String.Format(""))
         ' To(0) is the only recipient, because just srTo was added. MailAddress(srTo) was built
         ' without a display name, so CN takes whatever DisplayName that leaves.
-        strBuffer.AppendLine(String.Format("ATTENDEE;CN=""{0};RSVP=TRUE:mailto:{1}", mail.[To](0).DisplayName, mail.[To](0).Address))
+        strBuffer.AppendLine(String.Format("ATTENDEE;CN=""{0}"";RSVP=TRUE:mailto:{1}", mail.[To](0).DisplayName, mail.[To](0).Address))
         strBuffer.AppendLine("BEGIN:VALARM")
         ' A negative duration, so the reminder fires 15 minutes before DTSTART.
         strBuffer.AppendLine("TRIGGER:-PT15M")
@@ -100,7 +100,12 @@ Public Class CLS_Email
         Dim avCal As System.Net.Mail.AlternateView = System.Net.Mail.AlternateView.CreateAlternateViewFromString(strBuffer.ToString(), ct)
         mail.AlternateViews.Add(avCal)
 
-        SmtpClient.Send(mail)
+        Try
+            SmtpClient.Send(mail)
+        Finally
+            mail.Dispose()
+            SmtpClient.Dispose()
+        End Try
 
     End Function
 
@@ -535,7 +540,7 @@ Public Class CLS_Email
             If Not String.IsNullOrEmpty(SmtpServer) Then
                 ' A port of 0 or below throws before any message is built.
                 If SmtpPort > 0 Then
-                    Dim MailMessage As MailMessage
+                    Dim MailMessage As MailMessage = Nothing
 
                     ' strTo must not be Nothing. A null array throws here, and the outer Catch
                     ' rethrows it.
@@ -576,7 +581,7 @@ Public Class CLS_Email
                                         End If
                                     Next
                                 End If
-                                Dim SmtpClient As New System.Net.Mail.SmtpClient()
+                                Using SmtpClient As New System.Net.Mail.SmtpClient()
                                 SmtpClient.Host = SmtpServer
                                 If (Not EnableSSL OrElse SmtpPort <> 465) Then SmtpClient.Port = SmtpPort
                                 SmtpClient.EnableSsl = EnableSSL
@@ -590,6 +595,7 @@ Public Class CLS_Email
                                 End If
 
                                 SmtpClient.Send(MailMessage)
+                                End Using
 
                                 ' Releases the attachment streams before the next recipient's
                                 ' message opens the same files again.
@@ -598,6 +604,9 @@ Public Class CLS_Email
                             End If
 
                         Catch exRecipient As Exception
+                        Finally
+                            If MailMessage IsNot Nothing Then MailMessage.Dispose()
+                            MailMessage = Nothing
                         End Try
                     Next
                 Else
@@ -721,7 +730,7 @@ Public Class CLS_Email
                     ' Only strTo(0) becomes the To address. If it is null or empty, nothing is
                     ' sent and no error is raised.
                     If Not String.IsNullOrEmpty(strTo(0)) Then
-                        Dim MailMessage As New MailMessage(
+                        Using MailMessage As New MailMessage(
                                            New MailAddress(strFrom.Trim(), displayNameFrom.Trim()),
                                            New MailAddress(strTo(0).Trim()))
 
@@ -752,7 +761,7 @@ Public Class CLS_Email
                             Next
                         End If
 
-                        Dim SmtpClient As New System.Net.Mail.SmtpClient()
+                        Using SmtpClient As New System.Net.Mail.SmtpClient()
                         SmtpClient.Host = SmtpServer
                         If (Not EnableSSL OrElse SmtpPort <> 465) Then SmtpClient.Port = SmtpPort
                         SmtpClient.EnableSsl = EnableSSL
@@ -766,9 +775,11 @@ Public Class CLS_Email
                         ' There is no per-recipient Catch here, so a failed Send propagates to the
                         ' caller.
                         SmtpClient.Send(MailMessage)
+                        End Using
 
                         MailMessage.Attachments.Dispose()
                         MailMessage.Dispose()
+                        End Using
                     End If
                 Else
                     Throw New Exception(String.Format("Error al intentar notificar por email. SmtpPort={0}", SmtpPort.ToString))
@@ -820,7 +831,7 @@ Public Class CLS_Email
                                 Next
                             End If
 
-                            Dim SmtpClient As New SmtpClient()
+                            Using SmtpClient As New SmtpClient()
                             SmtpClient.Host = .SmtpServer
                             If (Not .EnableSSL OrElse .SmtpPort <> 465) Then SmtpClient.Port = .SmtpPort
                             SmtpClient.EnableSsl = .EnableSSL
@@ -831,6 +842,7 @@ Public Class CLS_Email
                             End If
 
                             SmtpClient.Send(mailMessage)
+                            End Using
                             mailMessage.Attachments.Dispose()
                         End Using
                     Next
@@ -938,7 +950,7 @@ Public Class CLS_Email
             ema.Sender = sFrom.Trim()
             ema.Subject = sSubject
             ema.UseHtml = True
-            ema.Body = sBody.Trim() & "(*NO RESPONDER: e-mail generado automáticamente.*)"
+            ema.Body = sBody.Trim()
             ema.DisplayName = sFromName.Trim
             ' With SSL forced on, passing port 465 makes the sender keep the client's default
             ' port, under the rule in SendEmailMessage.
@@ -1011,9 +1023,9 @@ Public Class CLS_Email
                 If Emails.Length > 0 Then
                     For Each Mail As String In Emails
                         If Not String.IsNullOrEmpty(Mail) AndAlso Not String.IsNullOrEmpty(Mail.Trim) Then
-                            ' There is no IgnoreCase option and the classes are lowercase only, so
-                            ' an address with capital letters fails.
-                            If Not Regex.Match(Mail.Trim, strRegextoTest).Success Then
+                            ' The classes are lowercase only; IgnoreCase lets capital letters
+                            ' match them as well.
+                            If Not Regex.Match(Mail.Trim, strRegextoTest, RegexOptions.IgnoreCase).Success Then
                                 Return False
                             End If
                         End If
@@ -1040,10 +1052,10 @@ Public Class CLS_Email
             Dim strLink As String = EmailAddress
 
             If LCase(Microsoft.VisualBasic.Left(strLink, 7)) <> "mailto:" Then strLink = String.Format("mailto:{0}", strLink)
-            If Subject <> String.Empty Then strLink = strLink & "?subject=" & Subject
+            If Subject <> String.Empty Then strLink = strLink & "?subject=" & Uri.EscapeDataString(Subject)
             If Body <> String.Empty Then
                 strLink = strLink & IIf(Subject = String.Empty, "?", "&")
-                strLink = String.Format("{0}body={1}", strLink, Body)
+                strLink = String.Format("{0}body={1}", strLink, Uri.EscapeDataString(Body))
             End If
 
             ' Process.Start hands the mailto link to whatever program the system has registered
