@@ -40,7 +40,7 @@ Namespace BusinessLayer
                     End If
                     ' A property with no matching column keeps its current value, and a Nothing
                     ' row leaves the object unchanged.
-                    If Not Row Is Nothing AndAlso Row.Table.Columns.Contains(MyNewColumnName) Then
+                    If Not Row Is Nothing AndAlso MyPropertiInfo.CanWrite AndAlso Row.Table.Columns.Contains(MyNewColumnName) Then
                         Dim MyValue As Object
                         MyValue = Row(MyNewColumnName)
 
@@ -392,7 +392,7 @@ Namespace BusinessLayer
             End If
 
             ' Create a new file 
-            Dim p As String = IO.Path.Combine(FilePath, String.Format("{0}_log_{1}.txt", FilePath, Date.Now.ToString("ddMMyyyy")))
+            Dim p As String = IO.Path.Combine(FilePath, String.Format("{0}_log_{1}.txt", IO.Path.GetFileName(FilePath), Date.Now.ToString("ddMMyyyy")))
 
             Dim FI As System.IO.StreamWriter
             ' The file name holds the date as day, month and four-digit year. Each day gets its
