@@ -45,7 +45,7 @@ Namespace BusinessLayer
                     Return CLS_Excel.Save2ExcelFile(dt, FullFileName)
                 End If
             Catch ex As Exception
-                Console.WriteLine(String.Format("yyyy-MM-dd HH:mm:ss", ex), ": ")
+                Console.WriteLine(String.Format("{0:yyyy-MM-dd HH:mm:ss}: {1}", DateTime.Now, ex))
                 Throw ex
             End Try
         End Function
@@ -62,7 +62,7 @@ Namespace BusinessLayer
                     Return CLS_Excel.Save2ExcelFile(dt, FullFileName, False)
                 End If
             Catch ex As Exception
-                Console.WriteLine(String.Format("yyyy-MM-dd HH:mm:ss", ex), ": ")
+                Console.WriteLine(String.Format("{0:yyyy-MM-dd HH:mm:ss}: {1}", DateTime.Now, ex))
                 Throw ex
             End Try
         End Function
@@ -94,18 +94,18 @@ Namespace BusinessLayer
                     If File.Exists(FullFileName) Then File.Delete(FullFileName)
                     worksheet.UsedRange.Columns.AutoFit()
 
-                    workbook.SaveAs(FullFileName, SpreadsheetGear.FileFormat.Excel8)
+                    workbook.SaveAs(FullFileName, If(FullFileName.EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase), SpreadsheetGear.FileFormat.OpenXMLWorkbook, SpreadsheetGear.FileFormat.Excel8))
                     workbook.Close()
                     Return 0
                 End If
             Catch ex As Exception
-                Console.WriteLine(String.Format("yyyy-MM-dd HH:mm:ss", ex), ": ")
+                Console.WriteLine(String.Format("{0:yyyy-MM-dd HH:mm:ss}: {1}", DateTime.Now, ex))
                 Throw ex
             End Try
         End Function
 
         ''' <summary>
-        ''' Guarda una o varias tablas en un xls generado con SpreadsheetGear.
+        ''' Guarda una o varias tablas en un xlsx generado con SpreadsheetGear.
         ''' </summary>
         ''' <param name="dsXls">Tabla(s) a exportar</param>
         ''' <param name="path">Carpeta donde guardarlo</param>
@@ -136,7 +136,7 @@ Namespace BusinessLayer
                     ' Unlike the single-table overload, this one does not delete an existing file
                     ' before saving.
                     Dim fullFile As String = Funciones.mod_path_(path) & fileName & ".xlsx"
-                    workbook.SaveAs(fullFile, SpreadsheetGear.FileFormat.Excel8)
+                    workbook.SaveAs(fullFile, SpreadsheetGear.FileFormat.OpenXMLWorkbook)
                     workbook.Close()
 
                     Return True
@@ -146,7 +146,7 @@ Namespace BusinessLayer
                 ' rethrown instead.
                 Return False
             Catch ex As Exception
-                Console.WriteLine(String.Format("yyyy-MM-dd HH:mm:ss", ex.ToString()))
+                Console.WriteLine(String.Format("{0:yyyy-MM-dd HH:mm:ss}: {1}", DateTime.Now, ex))
                 Throw ex
             End Try
         End Function
@@ -619,6 +619,7 @@ Namespace BusinessLayer
             Dim dt As DataTable
             Dim cc As Integer
             Dim nf As Integer
+            Dim sr As StreamReader = Nothing
 
             Try
                 dt = New DataTable()
@@ -703,7 +704,7 @@ Namespace BusinessLayer
                 End If
 
                 'LEER DESDE AQUI
-                Dim sr As New StreamReader(CSVFilePath, Encoding.Default)
+                sr = New StreamReader(CSVFilePath, Encoding.Default)
                 ' Every tab is removed, and the cleaned text is written back over the source file
                 ' before it is read a second time. The caller's CSV is changed on disk.
                 Dim csvore As String = Regex.Replace(sr.ReadToEnd(), "\t", String.Empty)
@@ -758,16 +759,19 @@ Namespace BusinessLayer
                 Dim nex As New Exception([String].Format("Error al leer datos del archivo csv. Detalles: {0}", ex.Message))
                 Console.WriteLine(nex.Message)
                 Throw nex
+            Finally
+                If Not sr Is Nothing Then sr.Dispose()
             End Try
         End Function
 
         Public Shared Function GetCSVFile69NewLocal(CSVFilePath As String) As DataTable
             Dim dt As DataTable
+            Dim sr As StreamReader = Nothing
 
             Try
                 dt = New DataTable()
 
-                Dim sr As New StreamReader(CSVFilePath, Encoding.Default)
+                sr = New StreamReader(CSVFilePath, Encoding.Default)
                 ' The first line holds the column names, split on "|", with double quotes removed
                 ' from the names only. Values keep their quotes. An empty file makes ReadLine
                 ' return Nothing and raises an error.
@@ -799,6 +803,8 @@ Namespace BusinessLayer
                 Dim nex As New Exception([String].Format("Error al leer datos del archivo csv. Detalles: {0}", ex.Message))
                 Console.WriteLine(nex.Message)
                 Throw nex
+            Finally
+                If Not sr Is Nothing Then sr.Dispose()
             End Try
         End Function
 
@@ -808,7 +814,7 @@ Namespace BusinessLayer
             Dim excelWorkbook As DevExpress.Spreadsheet.Workbook = Nothing
             Try
                 excelWorkbook = New DevExpress.Spreadsheet.Workbook()
-                Using stream As FileStream = New FileStream(FileName, System.IO.FileMode.Open)
+                Using stream As FileStream = New FileStream(FileName, System.IO.FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     ' The stream is always loaded as Xlsx, whatever the file's extension.
                     excelWorkbook.LoadDocument(stream, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
                     For i = 0 To excelWorkbook.Worksheets.Count - 1
@@ -824,7 +830,7 @@ Namespace BusinessLayer
                             columnName = excelWorkbook.Worksheets(i).Columns(iColums).Item(0).Value.TextValue
                             dt.Columns.Add(IIf(Not columnName Is Nothing, columnName, String.Format("columna_{0}", iColums)))
                         Next
-                        For iRows = 1 To lastRowIndex - 1
+                        For iRows = 1 To lastRowIndex
                             Dim prototype As DataRow
                             prototype = dt.NewRow()
                             For vCols = 0 To lastColumnIndex
