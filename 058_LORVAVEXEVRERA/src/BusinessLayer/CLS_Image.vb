@@ -51,7 +51,7 @@ Namespace BusinessLayer
                 ' The caller's bitmap is disposed here and must not be used after this call.
                 SourceImage.Dispose()
 
-                Dim IsHeigh As Boolean = False
+                Dim IsHeigh As Boolean = True
                 Dim IsWidth As Boolean = False
 
                 ' Portrait images are scaled by height. So are images narrower than DesiredWidth
@@ -89,6 +89,7 @@ Namespace BusinessLayer
                                               CType(ImageUpdated.Height * resize, Integer))
                 Graphic = System.Drawing.Graphics.FromImage(newImage)
                 Graphic.DrawImage(ImageUpdated, 0, 0, newImage.Width, newImage.Height)
+                ImageUpdated.Dispose()
 
                 Dim ImgParameters As New System.Drawing.Imaging.EncoderParameters(1)
                 ' JPEG quality on the 0 to 100 scale.
@@ -113,8 +114,10 @@ Namespace BusinessLayer
 
                 GraphicFinal.DrawImage(FinalImage, 0, 0, FinalGraphic.Width, FinalGraphic.Height)
                 GraphicFinal.Dispose()
+                FinalGraphic.Dispose()
                 FinalImage.Dispose()
                 Graphic.Dispose()
+                newImage.Dispose()
 
                 ' Success always returns True. Failures throw instead of returning False.
                 Return True
