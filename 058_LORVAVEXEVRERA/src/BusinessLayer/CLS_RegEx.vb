@@ -93,7 +93,7 @@ Namespace BusinessLayer
         ''' FormD splits each accented letter into its base letter plus a combining mark. Replace
         ''' then removes every match of Regex from that string.
         ''' </summary>
-        Public Shared Function CleanDiacritics(Value As String, Optional Regex As String = "[&^_@|a-zA-Z0-9 ,./-]") As String
+        Public Shared Function CleanDiacritics(Value As String, Optional Regex As String = "[^&^_@|a-zA-Z0-9 ,./-]") As String
             Try
                 If Not String.IsNullOrEmpty(Value) Then
                     Dim NormalizedValue As String = Value.Normalize(System.Text.NormalizationForm.FormD)
@@ -114,7 +114,7 @@ Namespace BusinessLayer
                     ' Days 01 to 28 pass in any month, 29 and 30 in every month but February, and
                     ' 31 only in 01, 03, 05, 07, 08, 10 and 12. The value ends with an optional
                     ' hyphen and four characters, the last of which is a digit.
-                    Dim RegEx As String = "^(([A-ZÑ&]{3,4})\d{2}((0[1-9]|1[012])(0[1-9]|1\d|2[0-8])|(0[13456789]|1[012])(29|30)|(0[13578]|1[02])31)|([02468][048]|[13579][26])0229)-?(\w{2}[A,0-9])\d{1}$"
+                    Dim RegEx As String = "^([A-ZÑ&]{3,4})(\d{2}((0[1-9]|1[012])(0[1-9]|1\d|2[0-8])|(0[13456789]|1[012])(29|30)|(0[13578]|1[02])31)|([02468][048]|[13579][26])0229)-?(\w{2}[A,0-9])\d{1}$"
                     If Text.RegularExpressions.Regex.Match(Value.Trim, RegEx).Success Then
                         Return True
                     Else
