@@ -47,6 +47,7 @@ Public Class CLS_Xml
             ' message.
             xmlDoc.LoadXml(XMLString.Trim())
             xmlDoc.Save(FullFileName)
+            Return True
 
         Catch ex As Exception
             Dim ErrorMessage As String = String.Format("Error al escribir el archivo xml: {0}", ex.Message)
@@ -127,12 +128,12 @@ Public Class CLS_Xml
 
             CharString = Item
 
-            If [String].Compare(CharString, "<") <> 1 Then
-                stringResult = "&lt"
-            ElseIf [String].Compare(CharString, "&") <> 1 Then
-                stringResult = "&amp"
-            ElseIf [String].Compare(CharString, ">") <> 1 Then
-                stringResult = "&gt"
+            If CharString = "<" Then
+                stringResult = "&lt;"
+            ElseIf CharString = "&" Then
+                stringResult = "&amp;"
+            ElseIf CharString = ">" Then
+                stringResult = "&gt;"
             Else
                 stringResult = CharString
             End If
@@ -174,7 +175,7 @@ Public Class CLS_Xml
 
             If CType(Obj, Object) IsNot Nothing Then
                 Using Mystream As MemoryStream = New MemoryStream()
-                    Using myWriter As StreamWriter = New StreamWriter(Mystream, System.Text.Encoding.UTF8)
+                    Using myWriter As StreamWriter = New StreamWriter(Mystream, New System.Text.UTF8Encoding(False))
                         Dim mySerializer = New System.Xml.Serialization.XmlSerializer(Obj.[GetType]())
                         mySerializer.Serialize(myWriter, Obj)
                         Return System.Text.Encoding.UTF8.GetString(Mystream.ToArray())
