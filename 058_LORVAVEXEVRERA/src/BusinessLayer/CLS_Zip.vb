@@ -56,15 +56,17 @@ Public Class CLS_Zip
 
         ' Only the first entry is extracted. Extract treats TargetXMLFile as a base directory and
         ' writes the entry beneath it under the entry's own name.
+        Dim extractedPath As String = TargetXMLFile
         Using zip As ZipFile = ZipFile.Read(SourceZipFile)
             Dim e As ZipEntry
             For Each e In zip
                 e.Extract(TargetXMLFile, ExtractExistingFileAction.OverwriteSilently)
+                extractedPath = Path.Combine(TargetXMLFile, e.FileName)
                 Exit For
             Next
         End Using
         ' An archive with no entries extracts nothing but still returns TargetXMLFile.
-        Return TargetXMLFile
+        Return extractedPath
     End Function
 
 End Class
