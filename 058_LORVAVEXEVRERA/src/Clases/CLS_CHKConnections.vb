@@ -37,15 +37,22 @@ Public Class CLS_CHKConnections
             TransactionEstuder = ConnectionEstuder.BeginTransaction(IsolationLevel.ReadCommitted)
             TransactionPassword = ConnectionPassword.BeginTransaction(IsolationLevel.ReadCommitted)
         Catch ex As Exception
+            CloseConnections()
             Throw New Exception(String.Format("ERROR.StartConnectionAndTransaction : {0}", ex.Message))
         End Try
+    End Sub
+
+    Private Sub CloseConnections()
+        If ConnectionEbook IsNot Nothing Then ConnectionEbook.Dispose()
+        If ConnectionEstuder IsNot Nothing Then ConnectionEstuder.Dispose()
+        If ConnectionPassword IsNot Nothing Then ConnectionPassword.Dispose()
     End Sub
 
     Public Sub CloseWithCommit()
         Try
             ' The commits are separate, not one distributed transaction. If a later commit throws,
-            ' the earlier ones are already permanent and the remaining commits and closes are
-            ' skipped.
+            ' the earlier ones are already permanent and the remaining commits are skipped; their
+            ' transactions end when the connections are closed in the Finally block.
             TransactionEbook.Commit()
             TransactionEstuder.Commit()
             TransactionPassword.Commit()
@@ -55,18 +62,20 @@ Public Class CLS_CHKConnections
             ConnectionEstuder.Dispose()
             ConnectionPassword.Close()
             ConnectionPassword.Dispose()
-            ' This is reached only when every commit and close succeeded. Any earlier exception
-            ' leaves SqlHelper.CHKConnections set.
+            ' The Finally block clears SqlHelper.CHKConnections even when an exception occurs.
             SqlHelper.CHKConnections = Nothing
         Catch ex As Exception
             Throw New Exception(String.Format("ERROR.CloseWithCommit : {0}", ex.Message))
+        Finally
+            CloseConnections()
+            SqlHelper.CHKConnections = Nothing
         End Try
     End Sub
 
     Public Sub CloseWithRollBack()
         Try
             ' The same order as the commits applies. A failing rollback skips the remaining
-            ' rollbacks, the closes and the reset of SqlHelper.CHKConnections.
+            ' rollbacks; their transactions end when the Finally block closes the connections.
             TransactionEbook.Rollback()
             TransactionEstuder.Rollback()
             TransactionPassword.Rollback()
@@ -79,6 +88,9 @@ Public Class CLS_CHKConnections
             SqlHelper.CHKConnections = Nothing
         Catch ex As Exception
             Throw New Exception(String.Format("ERROR.CloseWithRollBack : {0}", ex.Message))
+        Finally
+            CloseConnections()
+            SqlHelper.CHKConnections = Nothing
         End Try
     End Sub
 
