@@ -27,7 +27,7 @@ Public Class CLS_ELEMENTO
     ''' <summary>
     ''' Seven "1"/"0" characters, Monday first and Sunday last, one per weekday flag.
     ''' </summary>
-    Protected m_DIAS As String
+    Protected m_DIAS As String = "0000000"
     Protected m_existe As Boolean
     Protected m_UseEmail As Integer
     Protected m_CreateDate As DateTime
@@ -122,10 +122,8 @@ Public Class CLS_ELEMENTO
             Return m_LUNES
         End Get
         Set
-            ' Each day setter rewrites one position of m_DIAS. Mid returns an empty string past
-            ' the end, so positions hold only if Lunes through Domingo are first set in that
-            ' order. For example, setting Martes on an empty m_DIAS gives "1", which then reads as
-            ' Monday.
+            ' Each day setter rewrites one position of m_DIAS. m_DIAS starts as seven "0"
+            ' characters, so the days may be set in any order and each keeps its position.
             m_DIAS = IIf(Value = True, "1", "0") + Mid(m_DIAS, 2)
             m_LUNES = Value
         End Set
