@@ -17,7 +17,7 @@ Partial Public Class CLS_GROUP
         Try
             Dim Answer As Integer = SqlHelper.ExecuteScalar("insert Group_(Code,Description,Lvl,DayIni,DayFin,AllowedDays,InitTime,FinalTime" & _
             ") Values('" & Replace(Clave, "'", "''") & "','" & Replace(Descripcion, "'", "''") & "'," & m_NIVEL.ToString & "," & m_DIAINI.ToString & "," & m_DIAFIN.ToString & ",'" & Replace(m_DIAS, "'", "''") & "','" & Format(m_HORAINI, [GLOBAL].FORMATO_TIME) & "','" & _
-            Format(m_HORAFIN, [GLOBAL].FORMATO_TIME) & "')", [GLOBAL].CONFIG.CONN_STRING_PASS)  'RETORNA EL CAMPO INSERTADO "ID"
+            Format(m_HORAFIN, [GLOBAL].FORMATO_TIME) & "'); select SCOPE_IDENTITY()", [GLOBAL].CONFIG.CONN_STRING_PASS)  'RETORNA EL CAMPO INSERTADO "ID"
             ' Permissions are keyed on the new group id, so they can only be written after the
             ' insert has returned it.
             m_PERMISOS.SetPermGroup_(Answer)
@@ -94,7 +94,7 @@ Partial Public Class CLS_GROUP
             Dim Answer As Integer = SqlHelper.ExecuteNonQuery("Update Group_ set Description='" & Replace(Descripcion, "'", "''") & "',Lvl=" & m_NIVEL.ToString & ",DayIni=" & m_DIAINI.ToString & _
                 ",DayFin=" & m_DIAFIN.ToString & ",AllowedDays='" & Replace(m_DIAS, "'", "''") & "',InitTime='" & Format(m_HORAINI, [GLOBAL].FORMATO_TIME) & "',FinalTime='" & _
                                                         Format(m_HORAFIN, [GLOBAL].FORMATO_TIME) & "' where Code='" & Replace(Clave, "'", "''") & "'", [GLOBAL].CONFIG.CONN_STRING_PASS)
-            m_PERMISOS.SetPermGroup_(Answer)
+            m_PERMISOS.SetPermGroup_(Me.GetGroupId_(Clave))
             Return Answer
         Catch ex As Exception
             MessageBox.Show("UPDATE GROUP_ " & ex.Message)
@@ -118,7 +118,7 @@ Partial Public Class CLS_GROUP
     End Function
 
     Private Function GetGroupId_(ByVal Code As String) As Integer
-        Return SqlHelper.ExecuteScalar(String.Format("select IdGroup_ from Group_ where Code = '{0}'", Replace(Code, "'", "''")), [GLOBAL].CONFIG.CONN_STRING_PASS)
+        Return SqlHelper.ExecuteScalar(String.Format("select IdGroup from Group_ where Code = '{0}'", Replace(Code, "'", "''")), [GLOBAL].CONFIG.CONN_STRING_PASS)
     End Function
 
     Public Shared Function GetAllGroups_() As DataTable
@@ -219,11 +219,11 @@ Partial Public Class CLS_GROUP
     End Function
 
     Public Shared Function GetGroupByIdDbPass(ByVal Id As Integer) As CLS_GROUP
-        Return GetGroupDbPass(String.Format("select IdGroup, Code, Descripcion from Group_ where Id={0}", Id))
+        Return GetGroupDbPass(String.Format("select * from Group_ where IdGroup={0}", Id))
     End Function
 
     Public Shared Function GetGroupByIdDbConsoft(ByVal Id As Integer) As CLS_GROUP
-        Return GetGroupDbConsoft(String.Format("select top 1 IdGroup, Code, Descripcion from Group_ where Id = {0}", Id))
+        Return GetGroupDbConsoft(String.Format("select top 1 * from Group_ where Id = {0}", Id))
     End Function
 
     Public Shared Function GetGroupByCode_(ByVal cCLAVE As String) As CLS_GROUP
@@ -235,11 +235,11 @@ Partial Public Class CLS_GROUP
     End Function
 
     Public Shared Function GetGroupByCodeDbPass(ByVal Code As String) As CLS_GROUP
-        Return GetGroupDbPass(String.Format("select IdGroup, Code, Description from Group_ where Code='{0}'", Replace(Code, "'", "''")))
+        Return GetGroupDbPass(String.Format("select * from Group_ where Code='{0}'", Replace(Code, "'", "''")))
     End Function
 
     Public Shared Function GetGroupByCodeDbConsoft(ByVal Code As String) As CLS_GROUP
-        Return GetGroupDbConsoft(String.Format("select IdGroup, Code, Description from Group_ where Code='{0}'", Replace(Code, "'", "''")))
+        Return GetGroupDbConsoft(String.Format("select * from Group_ where Code='{0}'", Replace(Code, "'", "''")))
     End Function
 
     ''' <summary>
