@@ -74,7 +74,7 @@ Public Class CLS_ITEMS
                             IIf(Activo, "1", "0") & "," & _
                             IIf(Acceso, "1", "0") & "," & _
                             Permiso.ToString & "," & _
-                            Sistema.ToString & ")", CONFIG.CONN_STRING_SIST)
+                            Sistema.ToString & "); select SCOPE_IDENTITY()", CONFIG.CONN_STRING_SIST)
             Return newId
         Catch ex As Exception
             MessageBox.Show("Error al Insertar a la BD - " & ex.Message)
@@ -139,9 +139,8 @@ Public Class CLS_ITEMS
                     For Each row In dt.Rows
                         Me.DeleteItem(CType(row("ID"), Integer))
                     Next
-                Else
-                    SqlHelper.ExecuteNonQuery("delete clmprocnasa_opciones_file where IDPARENT=" & itemId.ToString & " and DELETEDITEM=0", CONFIG.CONN_STRING_SIST)
                 End If
+                SqlHelper.ExecuteNonQuery("delete clmprocnasa_opciones_file where IDPARENT=" & itemId.ToString & " and DELETEDITEM=0", CONFIG.CONN_STRING_SIST)
 
                 SqlHelper.ExecuteNonQuery("delete clmprocnasa_opciones where ID=" & itemId.ToString & " and DELETEDITEM=0", CONFIG.CONN_STRING_SIST)
 
