@@ -65,7 +65,7 @@ Public Class CLS_ITEMS_FILE
 
                 dt.Rows.Add(row)
 
-                .DataAdapter.Update(dt)
+                Return .DataAdapter.Update(dt)
 
             End With
 
