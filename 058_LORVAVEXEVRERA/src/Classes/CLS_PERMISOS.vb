@@ -1,3 +1,4 @@
+Imports System.Data.SqlClient
 Imports LORVAVEX.EVRERA.DataAccess
 Imports [GLOBAL]
 
@@ -45,25 +46,31 @@ Namespace Classes
     End Function
     ''' <summary>
     ''' Replaces this user's rows for this subsystem: delete first, then one insert per flag that is
-    ''' on. With no transaction, a failure after the delete leaves the delete and any earlier
-    ''' inserts in place, and 0 is returned.
+    ''' on. The delete and inserts run in one transaction, so a failure rolls them all back,
+    ''' and 0 is returned.
     ''' </summary>
     Public Function Save(ByVal UserID As Integer) As Integer
         Try
+            Using cn As New SqlConnection(CONFIG.CONN_STRING_PASS)
+                cn.Open()
+                Using tr As SqlTransaction = cn.BeginTransaction()
 
             'Primero borramos todos los permisos que tenga el usuario para poder hacer el merge
             Dim ret As Integer = SqlHelper.ExecuteNonQuery("DELETE tb_user_rights where id_isit = " & Integer.Parse(Me.Sistema).ToString & _
-                                    " and id_user = " & UserID.ToString & " ", CONFIG.CONN_STRING_PASS)
+                                    " and id_user = " & UserID.ToString & " ", cn, tr)
 
             ' Only flags 0 to 99 are written here; flag 100 is never stored by this loop.
             For i As Integer = 0 To 99
                 If Permiso(i) = True Then
-                    ret = SqlHelper.ExecuteNonQuery("INSERT INTO tb_user_rights VALUES (" & UserID.ToString & "," & Integer.Parse(Sistema).ToString & "," & i.ToString & ", 1)", CONFIG.CONN_STRING_PASS)
+                    ret = SqlHelper.ExecuteNonQuery("INSERT INTO tb_user_rights VALUES (" & UserID.ToString & "," & Integer.Parse(Sistema).ToString & "," & i.ToString & ", 1)", cn, tr)
                 End If
             Next
+            tr.Commit()
             ' This is the row count of the last statement run: the delete when no flag is on,
             ' otherwise the last insert.
             Return ret
+                End Using
+            End Using
         Catch ex As Exception
             MessageBox.Show("ERROR al guardar permisos " & ex.Message)
             Return 0
@@ -78,6 +85,7 @@ Namespace Classes
                                " id_user = " & UserId.ToString & " ", CONFIG.CONN_STRING_PASS)
         Catch ex As Exception
             MessageBox.Show("ERROR al DeleteByUser " & ex.Message)
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -147,16 +155,22 @@ Namespace Classes
     ''' </summary>
     Public Function SavePermisos(ByVal UserID As Integer, ByVal ConexionStringsP As String) As Integer
         Try
+            Using cn As New SqlConnection(ConexionStringsP)
+                cn.Open()
+                Using tr As SqlTransaction = cn.BeginTransaction()
             'Primero borramos todos los permisos que tenga el usuario para poder hacer el merge
             Dim ret As Integer = SqlHelper.ExecuteNonQuery("DELETE tb_user_rights where id_isit = " & Integer.Parse(Me.Sistema).ToString & _
-                                " and id_user = " & UserID.ToString & " ", ConexionStringsP)
+                                " and id_user = " & UserID.ToString & " ", cn, tr)
 
             For i As Integer = 0 To 99
                 If Permiso(i) = True Then
-                    ret = SqlHelper.ExecuteNonQuery("INSERT INTO tb_user_rights VALUES (" & UserID.ToString & "," & Integer.Parse(Sistema).ToString & "," & i.ToString & ", 1)", ConexionStringsP)
+                    ret = SqlHelper.ExecuteNonQuery("INSERT INTO tb_user_rights VALUES (" & UserID.ToString & "," & Integer.Parse(Sistema).ToString & "," & i.ToString & ", 1)", cn, tr)
                 End If
             Next
+            tr.Commit()
             Return ret
+                End Using
+            End Using
         Catch ex As Exception
             MessageBox.Show("ERROR al guardar permisos " & ex.Message)
             Return 0
