@@ -114,11 +114,11 @@ Public Class CLS_PERMISOS_COLLECTION : Implements ICollection
 
             End If
 
-            ' Any error goes to the empty Catch, and the caller then gets Nothing, not a partial
-            ' collection.
+            ' Any error is rethrown, so the caller never gets a partial collection.
             Return mPermisos
 
         Catch
+            Throw
         End Try
     End Function
     ''' <summary>
@@ -141,6 +141,7 @@ Public Class CLS_PERMISOS_COLLECTION : Implements ICollection
             Return mPermisos
 
         Catch
+            Throw
         End Try
     End Function
 #End Region
