@@ -39,7 +39,7 @@ Namespace Classes
                 ' '08:30:00'.
                 res = CInt(DataAccess.SqlHelper.ExecuteScalar("INSERT INTO PUESTO " _
                                                   & "(CLAVEPUESTO,NOMBREPUESTO,NIVEL,DIAINI,DIAFIN,DIAS,HORAINI,HORAFIN) " _
-                                                  & "VALUES ('" & SqlText(Clave) & "','" & SqlText(Descripcion) & "'," & m_NIVEL.ToString & "," & m_DIAINI.ToString & "," & m_DIAFIN.ToString & ",'" & SqlText(m_DIAS) & "','" & Format(m_HORAINI, "HH:mm:ss") & "','" & Format(m_HORAFIN, "HH:mm:ss") & "')", CONFIG.CONN_STRING_PASS))
+                                                  & "VALUES ('" & SqlText(Clave) & "','" & SqlText(Descripcion) & "'," & m_NIVEL.ToString & "," & m_DIAINI.ToString & "," & m_DIAFIN.ToString & ",'" & SqlText(m_DIAS) & "','" & Format(m_HORAINI, "HH:mm:ss") & "','" & Format(m_HORAFIN, "HH:mm:ss") & "'); SELECT CAST(SCOPE_IDENTITY() AS INT)", CONFIG.CONN_STRING_PASS))
 
                 ' Permissions are set only after the insert returned without an exception. An
                 ' exception in either step gives 0 after a message box.
@@ -117,7 +117,7 @@ Namespace Classes
                 & "WHERE CLAVEPUESTO='" & SqlText(Clave) & "'" _
                 , CONFIG.CONN_STRING_PASS)
 
-                m_PERMISOS.SetPermisosPuesto_(res)
+                m_PERMISOS.SetPermisosPuesto_(ID)
 
                 Return res
             Catch ex As Exception
@@ -146,7 +146,7 @@ Namespace Classes
                     StrSql = New StringBuilder
                     ' Both DELETE statements go to the server in one batch on the same connection
                     ' string.
-                    StrSql.AppendLine(String.Format("DELETE FROM PUESTO WHERE CLAVEPUESTO='{0}'" & vbNewLine & "DELETE FROM [MINT].[dbo].[admProductos]  WHERE CCODIGOPRODUCTO='{0}'", ID))
+                    StrSql.AppendLine(String.Format("DELETE FROM PUESTO WHERE CVEELEMENTO='{0}'" & vbNewLine & "DELETE FROM [MINT].[dbo].[admProductos]  WHERE CCODIGOPRODUCTO='{0}'", ID))
                     Return CInt(DataAccess.SqlHelper.ExecuteScalar(StrSql.ToString(), CONFIG.CONN_STRING_PASS))
                 End If
             Catch ex As Exception
