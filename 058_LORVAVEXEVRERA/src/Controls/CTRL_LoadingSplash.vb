@@ -128,7 +128,10 @@ Public Class CTRL_LoadingSplash
             CalculateCenter()
             If HandleParentSize Then
                 ' Only the parent passed here is watched for resizing.
-                AddHandler Me.Parent.ClientSizeChanged, AddressOf psParentSizeChanged
+                _SizeParent = Me.Parent
+                psWatchParentSize(True)
+                AddHandler Me.ParentChanged, AddressOf psOwnParentChanged
+                AddHandler Me.Disposed, AddressOf psOwnDisposed
             End If
         End If
 
@@ -141,6 +144,25 @@ Public Class CTRL_LoadingSplash
 
     Private Sub psParentSizeChanged(sender As Object, e As EventArgs)
         CalculateCenter()
+    End Sub
+
+    Private Sub psWatchParentSize(ByVal Watch As Boolean)
+        If _SizeParent Is Nothing OrElse Watch = _SizeHandled Then Return
+        If Watch Then
+            AddHandler _SizeParent.ClientSizeChanged, AddressOf psParentSizeChanged
+        Else
+            RemoveHandler _SizeParent.ClientSizeChanged, AddressOf psParentSizeChanged
+        End If
+        _SizeHandled = Watch
+    End Sub
+
+    Private Sub psOwnParentChanged(sender As Object, e As EventArgs)
+        psWatchParentSize(Me.Parent Is _SizeParent AndAlso Not Me.IsDisposed)
+    End Sub
+
+    Private Sub psOwnDisposed(sender As Object, e As EventArgs)
+        psWatchParentSize(False)
+        _SizeParent = Nothing
     End Sub
 
     Private Sub psCenter(ByVal Parent As Control)
@@ -182,6 +204,8 @@ Public Class CTRL_LoadingSplash
     Private _Description As String
     Private _LoadingType As eLoadingType
     Private _ProgressValue As Integer
+    Private _SizeParent As Control
+    Private _SizeHandled As Boolean
 
 #Region "Enums"
     Enum eLoadingType
