@@ -45,8 +45,7 @@ Public Class OledbHelper
     End Function
 
     ''' <summary>
-    ''' Returns -1 when the statement fails, but 0 when Open fails, because the result is then never
-    ''' assigned.
+    ''' Returns -1 when the statement fails and also when Open fails.
     ''' </summary>
     Public Shared Function ExecutaNoQuery_(ByVal strconn As String, ByVal sql As String) As Integer
 
@@ -57,6 +56,7 @@ Public Class OledbHelper
             ExecutaNoQuery_ = ExecutaNoQuery_(obj_cnn, sql)
         Catch exc As Exception
             MessageBox.Show("Erro ao executar query: " & exc.Message)
+            ExecutaNoQuery_ = -1
         Finally
             obj_cnn.Dispose()
         End Try
