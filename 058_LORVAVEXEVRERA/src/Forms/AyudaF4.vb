@@ -131,7 +131,11 @@ Partial Public Class AyudaF4
         Dim rows As DataRow()
         ' Si es numerica no se usa LIKE
         If _TablaAyuda.Columns(_Columna1).DataType.Equals(Type.GetType("System.Decimal")) Then
-            rows = _TablaAyuda.Select(_Columna1 & " = '" & _PalabraFiltro & "'")
+            Try
+                rows = _TablaAyuda.Select(_Columna1 & " = '" & _PalabraFiltro & "'")
+            Catch
+                rows = _TablaAyuda.Select(_Columna1 & " is null")
+            End Try
         ElseIf _TablaAyuda.Columns(_Columna1).DataType.Equals(Type.GetType("System.DateTime")) Then
             Try
                 Dim fechaver As Date = CDate(_PalabraFiltro)
@@ -143,7 +147,7 @@ Partial Public Class AyudaF4
             End Try
         Else
             If _PalabraFiltro <> String.Empty Then
-                rows = _TablaAyuda.Select(_Columna1 & " like '%" & _PalabraFiltro)
+                rows = _TablaAyuda.Select(_Columna1 & " like '%" & _PalabraFiltro & "%'")
             Else
                 rows = _TablaAyuda.Select(_Columna1 & " is not null")
             End If
@@ -172,8 +176,11 @@ Partial Public Class AyudaF4
                 myf = g.MeasureString(dC.Caption, grdDatos.Font, 500, sf)
                 For Each dr As DataRow In _TablaAyuda.Rows
                     ' This writes into the caller's table, not the working copy. Null cells of a
-                    ' shown column become empty strings there.
-                    If dr(Columna).Equals(DBNull.Value) Then dr(Columna) = String.Empty
+                    ' shown text column become empty strings there; other null cells are skipped.
+                    If dr(Columna).Equals(DBNull.Value) Then
+                        If Not dC.DataType.Equals(Type.GetType("System.String")) Then Continue For
+                        dr(Columna) = String.Empty
+                    End If
                     If g.MeasureString(CStr(dr(Columna)), grdDatos.Font, 500, sf).Width > myf.Width Then
                         myf = g.MeasureString(CStr(dr(Columna)).TrimEnd, grdDatos.Font, 500, sf)
                     End If
@@ -195,18 +202,25 @@ Partial Public Class AyudaF4
                 AddHandler myTC.EnterDown, AddressOf FiltraDatos
 
                 tabla.GridColumnStyles.Add(myTC)
+                sf.Dispose()
+                g.Dispose()
                 Exit Sub
             End If
         Next
+        sf.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub FiltraDatos(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFiltro.TextChanged
         Dim rows As DataRow()
-        _TablaAyudaTrabajo.Rows.Clear()
         ' Si es numerica no se usa LIKE
         'ES UNA COINCIDENCIA DECIRLE Q LA PRIMERA COLUMNA ES EL FILTRO
         If _TablaAyuda.Columns(_Columna1).DataType.Equals(Type.GetType("System.Decimal")) Then
-            rows = _TablaAyuda.Select(_Columna1 & " = '" & txtFiltro.Text & "'")
+            Try
+                rows = _TablaAyuda.Select(_Columna1 & " = '" & txtFiltro.Text & "'")
+            Catch
+                rows = _TablaAyuda.Select(_Columna1 & " is null")
+            End Try
         ElseIf _TablaAyuda.Columns(_Columna1).DataType.Equals(Type.GetType("System.DateTime")) Then
             Try
                 ' CDate only validates the text. The parsed value is not used in the query.
@@ -220,12 +234,13 @@ Partial Public Class AyudaF4
             End Try
         Else
             If txtFiltro.Text <> String.Empty Then
-                rows = _TablaAyuda.Select(_Columna1 & " like '%" & txtFiltro.Text)
+                rows = _TablaAyuda.Select(_Columna1 & " like '%" & txtFiltro.Text & "%'")
             Else
                 rows = _TablaAyuda.Select(_Columna1 & " is not null")
             End If
         End If
 
+        _TablaAyudaTrabajo.Rows.Clear()
         Dim i As Integer
         For i = 0 To rows.Length - 1
             _TablaAyudaTrabajo.ImportRow(rows(i))
@@ -245,6 +260,8 @@ Partial Public Class AyudaF4
         ' caller's table.
         If _TablaAyuda.Columns(_Columna1).DataType.Equals(Type.GetType("System.Decimal")) Or _
             _TablaAyuda.Columns(_Columna1).DataType.Equals(Type.GetType("System.DateTime")) Then
+            Dim Valor1 As String = "#" & grdDatos(grdDatos.CurrentRowIndex, 0) & "#"
+            If _TablaAyuda.Columns(_Columna1).DataType.Equals(Type.GetType("System.Decimal")) Then Valor1 = CDec(grdDatos(grdDatos.CurrentRowIndex, 0)).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             'Si la primera columna es numerica entonces chequeamos la columna 2
             If _Columna2 <> String.Empty Then
@@ -254,16 +271,16 @@ Partial Public Class AyudaF4
                      _TablaAyuda.Columns(_Columna2).DataType.Equals(Type.GetType("System.DateTime")) Then
 
                     'Si las primeras 2 columnas son numericas los comparamos para filtrar
-                    rows = _TablaAyudaTrabajo.Select(_Columna1 & " = #" & grdDatos(grdDatos.CurrentRowIndex, 0) & "# and " & _Columna2 & " = #" & grdDatos(grdDatos.CurrentRowIndex, 1) & "#")
+                    rows = _TablaAyudaTrabajo.Select(_Columna1 & " = " & Valor1 & " and " & _Columna2 & " = #" & grdDatos(grdDatos.CurrentRowIndex, 1) & "#")
                 Else
 
                     ' Si la primera es numerica y la segunda no se filtra de forma mixta
-                    rows = _TablaAyudaTrabajo.Select(_Columna1 & " = #" & grdDatos(grdDatos.CurrentRowIndex, 0) & "# and " & _Columna2 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 1))
+                    rows = _TablaAyudaTrabajo.Select(_Columna1 & " = " & Valor1 & " and " & _Columna2 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 1) & "%'")
                 End If
             Else
 
                 ' Si solo utilizamos la primera columna
-                rows = _TablaAyudaTrabajo.Select(_Columna1 & " = #" & grdDatos(grdDatos.CurrentRowIndex, 0) & "#")
+                rows = _TablaAyudaTrabajo.Select(_Columna1 & " = " & Valor1)
             End If
 
 
@@ -273,10 +290,10 @@ Partial Public Class AyudaF4
                 _TablaAyuda.Columns(_Columna2).DataType.Equals(Type.GetType("System.DateTime")) Then
                     rows = _TablaAyudaTrabajo.Select(_Columna1 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 0) & "%' and " & _Columna2 & " = #" & grdDatos(grdDatos.CurrentRowIndex, 1) & "#")
                 Else
-                    rows = _TablaAyudaTrabajo.Select(_Columna1 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 0) & "%' and " & _Columna2 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 1))
+                    rows = _TablaAyudaTrabajo.Select(_Columna1 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 0) & "%' and " & _Columna2 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 1) & "%'")
                 End If
             Else
-                rows = _TablaAyudaTrabajo.Select(_Columna1 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 0))
+                rows = _TablaAyudaTrabajo.Select(_Columna1 & " like '%" & grdDatos(grdDatos.CurrentRowIndex, 0) & "%'")
             End If
         End If
         If rows.Length <> 0 Then RowSelected = rows(0)
