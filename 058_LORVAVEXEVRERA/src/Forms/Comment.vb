@@ -18,7 +18,7 @@ Public Class Comment
     Private Sub SaveInfo()
         ' Doubling single quotes keeps an apostrophe inside the SQL string literal; logDate takes
         ' the server's clock.
-        Dim sqlInsert = "insert into quotationsLog(qID,logDate,logUser,logComment) values(" & qFolio & ", getdate(), '" & Replace(userInitials, "'", "''") & "', '" & Replace(txtAdd.Text.Trim, "'", "''") & "')"
+        Dim sqlInsert = "insert into quotationsLog(qID,logDate,logUser,logComment) values(" & qFolio & ", getdate(), '" & Replace(userInitials, "'", "''") & "', '" & Replace(txtAdd.Text.Trim, "'", "''") & "'); select @@ROWCOUNT"
 
         Try
             Cursor = Cursors.WaitCursor
