@@ -17,6 +17,8 @@ Public Class xFrmSimpleLookUpSelector
     ''' Handles click on button ok.
     ''' </summary>
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
+        If Not Validates() Then Return
+
         '' Specify the result
         Me.DialogResult = DialogResult.OK
 
