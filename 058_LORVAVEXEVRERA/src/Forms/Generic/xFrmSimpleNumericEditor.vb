@@ -11,6 +11,7 @@ Public Class xFrmSimpleNumericEditor
     End Sub
 
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
+        If Not ValoresValidos() Then Return
         Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
