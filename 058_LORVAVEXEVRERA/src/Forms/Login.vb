@@ -83,9 +83,11 @@ Public Class Login
 
 
             ' The dialog closes only when the schedule check passes. Otherwise it stays open, with
-            ' mUsuario already filled and Existe True.
+            ' mUsuario already filled and Existe False.
             If ( _validarHorario(mUsuario) ) Then
                 Me.Close()
+            Else
+                mUsuario.Existe = False
             End If
 
         Else
