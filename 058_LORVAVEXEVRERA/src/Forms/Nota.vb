@@ -7,6 +7,7 @@ Public Class Nota
     Private m_Ctrl As Control
     Private m_Usuario As CLS_USUARIO
     Private m_Idx As String = String.Empty
+    Private m_Msg As String = String.Empty
 
     Private m_Formulario, m_Index As String
     Private m_Data As CLS_DATA
@@ -60,6 +61,7 @@ Public Class Nota
         'Agregar cualquier inicialización después de la llamada a InitializeComponent()
         m_Ctrl = ctrl
         Me.txt_Nota.Text = msg
+        m_Msg = msg
         Me.ShowInTaskbar = False
     End Sub
 
@@ -107,7 +109,7 @@ Public Class Nota
             Me.m_Ds.Tables("TNotas_Configuracion").PrimaryKey = xpk
         End If
 
-        Me.txt_Nota.Text = String.Empty
+        Me.txt_Nota.Text = m_Msg
         m_Formulario = m_Ctrl.FindForm.Name
         ' The key is the control name followed by the m_Idx suffix, so one control can hold
         ' several notes. ExisteNota_ builds the same key.
