@@ -101,9 +101,8 @@ Partial Public Class Preguntar
         Dim uintIndice As Integer = 0
         Try
             If Not dsPreguntas Is Nothing Then
-                If dsPreguntas.Tables(0).Rows.Count > 0 Then
-                    uintIndice = dsPreguntas.Tables(0).Rows(dsPreguntas.Tables(0).Rows.Count - 1)("foliofdc")
-                End If
+                Dim tblFolio As DataTable = SqlHelper.ExecuteDatatable("Select isnull(max(cast(foliofdc as int)), 0) from grilla72", [GLOBAL].CONFIG.CONN_STRING_PASS)
+                uintIndice = CInt(tblFolio.Rows(0)(0))
             Else
                 uintIndice = 0
             End If
@@ -546,9 +545,11 @@ Partial Public Class Preguntar
 
             If SqlHelper.ExecuteNonQuery(consulta, [GLOBAL].CONFIG.CONN_STRING_PASS) = 0 Then
                 MessageBox.Show("Register not updated!")
+                Return False
             End If
         Catch ex As Exception
             MessageBox.Show("Anservectvdysu" & ex.Message & vbCrLf & ex.StackTrace)
+            Return False
         End Try
         Return True
 
@@ -584,7 +585,7 @@ Partial Public Class Preguntar
 
     Private Sub btnEliminar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnEliminar.Click
         If Me.rbnBuscar.Checked Then
-            If Me.idUsuarioPregunta = "Administrator" Then
+            If Me.userLevel = "Administrator" Then
                 If Me.userInitials <> Me.inicialesPregunta Then
                     MessageBox.Show("Only the user who registered the question can delete it")
                     Exit Sub
@@ -611,6 +612,7 @@ Partial Public Class Preguntar
                     MessageBox.Show("Register not deleted!")
                 End If
             Catch ex As Exception
+                Me.Cursor = Cursors.Default
                 MessageBox.Show("Anservectvdysu" & ex.Message & vbCrLf & ex.StackTrace)
                 Exit Sub
             End Try
@@ -635,6 +637,12 @@ Partial Public Class Preguntar
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
         MyBase.Dispose()
+    End Sub
+
+    Private Sub Preguntar_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If oConn2 IsNot Nothing Then
+            oConn2.Close()
+        End If
     End Sub
 End Class
 End Namespace
