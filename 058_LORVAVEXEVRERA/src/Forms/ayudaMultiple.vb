@@ -104,9 +104,8 @@ Public Class ayudaMultiple
             ' Ticking nothing and ticking every item both give "ESCOGER" with Valores left
             ' Nothing. Only a partial selection counts as confirmed.
             If coll.Count < cboAyuda.Items.Count And coll.Count <> 0 Then
-                ' Bounds 0 To Count give Count+1 slots, so three ticks yield four entries with the
-                ' last one left Nothing.
-                ReDim _Valores(0 To coll.Count)
+                ' Bounds 0 To Count - 1 give one slot for each ticked item.
+                ReDim _Valores(0 To coll.Count - 1)
                 If coll.Count < _Datasource.Rows.Count Then
                     For Each item In coll
                         ' The checked index is used as the row index, so the list order must match
