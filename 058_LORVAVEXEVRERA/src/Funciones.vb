@@ -508,9 +508,9 @@ Public NotInheritable Class Funciones
                 j = j + NameSplit(i).Length
                 InitialSplit(i) = String.Empty
             Next
-            ' NumChars of zero or less means one letter per word. A positive NumChars is capped at
-            ' the total number of letters so the loop can finish.
-            If Not NumChars > 0 Then j = NameSplit.Length Else If NumChars < j Then j = NumChars
+            ' NumChars of zero or less means one letter per word, capped at the total number of
+            ' letters. A positive NumChars is capped at the total number of letters so the loop can finish.
+            If Not NumChars > 0 Then j = Math.Min(NameSplit.Length, j) Else If NumChars < j Then j = NumChars
             ReturnStr = String.Empty
             i = 0
             If NameSplit.Length > 0 Then
@@ -587,7 +587,7 @@ Public NotInheritable Class Funciones
         If (New Text.RegularExpressions.Regex("(?=.*\d)")).Match(password).Success Then SecurityLevel += 1
         If (New Text.RegularExpressions.Regex("([a-z])+")).Match(password).Success Then SecurityLevel += 1
         If (New Text.RegularExpressions.Regex("([A-Z])+")).Match(password).Success Then SecurityLevel += 1
-        If (New Text.RegularExpressions.Regex("^[a-zA-Z0-9]+$")).IsMatch(password) Then SecurityLevel += 1
+        If Not (New Text.RegularExpressions.Regex("^[a-zA-Z0-9]+$")).IsMatch(password) Then SecurityLevel += 1
         If password.Length >= 10 Then SecurityLevel += 1
         Return CType(SecurityLevel, CLS_ENUMERATORS.eSecurityLevel)
     End Function
@@ -697,6 +697,7 @@ Public NotInheritable Class Funciones
                         .Titulo3 = Titulo3
                         .ShowDialog()
                         ResultRow = .SelectedRow
+                        .Dispose()
                     End With
                 Else
                     MessageBox.Show(MESSAGES.FORM_NO_RESULTS, MESSAGES.CAPTION_ALERT, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -723,6 +724,7 @@ Public NotInheritable Class Funciones
                     fdatos.Text = Descripcion
                     fdatos.ShowDialog()
                     ResultRow = fdatos.RowSelected
+                    fdatos.Dispose()
                 Else
                     MessageBox.Show(MESSAGES.FORM_NO_RESULTS, MESSAGES.CAPTION_ALERT, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
@@ -860,7 +862,7 @@ Public NotInheritable Class Funciones
                 .Referencia = Referencia
                 .Saldo = Saldo
                 .FhaCorte = FhaCorte
-                .lEsconderVentanaVacia = True
+                .lEsconderVentanaVacia = lEsconderVentanaVacia
                 .ShowDialog()
             End With
             Return True

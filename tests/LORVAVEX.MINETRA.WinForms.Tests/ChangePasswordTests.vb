@@ -12,13 +12,13 @@ Public Class ChangePasswordTests
             Dim newPassword As Control = window.Controls.Find("NewPass1TextEdit", True).Single()
             Dim meter As Control = window.Controls.Find("SecurityPanel", True).Single()
 
-            ' Lower case letters only: low.
+            ' Lower case letters only: insecure.
             newPassword.Text = "abc"
-            Assert.Equal(Color.Orange, meter.BackColor)
+            Assert.Equal(Color.Red, meter.BackColor)
 
-            ' Digits, both cases, letters and digits only, ten characters: very high.
+            ' Digits, both cases, ten characters, no special character: high.
             newPassword.Text = "Abc123xyzW"
-            Assert.Equal(Color.Green, meter.BackColor)
+            Assert.Equal(Color.LimeGreen, meter.BackColor)
             window.Close()
         End Using
     End Sub
