@@ -101,7 +101,7 @@ Partial Public NotInheritable Class CfdListForm
                             maestraInfo = maestraBal.GetEntityObjectsByUUID(TryCast(Me._invoiceSelection.GetSelectedRow(i), DataRowView)(conIoUUID), connectionString)
                             ' The archive record is marked invalid and cancelled, and the change
                             ' is logged, only when a record with an ID above zero is found.
-                            If Not maestraInfo Is Nothing AndAlso maestraInfo.ID > 0 Then
+                            If Not maestraInfo Is Nothing AndAlso maestraInfo.ID > 0 AndAlso (cancelErrors Is Nothing OrElse cancelErrors.Keys.Count = 0) Then
                                 maestraInfo.IsValid = False
                                 maestraInfo.Cancelado = True
                                 maestraInfo.Informacion = "Marcado como cancelado"
@@ -111,8 +111,8 @@ Partial Public NotInheritable Class CfdListForm
                                                              System.Reflection.MethodBase.GetCurrentMethod().Name, maestraInfo.Origen, String.Empty)
                             End If
 
-                            ' The archive record is already saved as cancelled before errors are
-                            ' checked. The first error entry is thrown to the inner Catch, which
+                            ' The archive record is saved as cancelled only when no errors were
+                            ' returned. The first error entry is thrown to the inner Catch, which
                             ' shows it and moves on to the next row.
                             If Not cancelErrors Is Nothing AndAlso cancelErrors.Keys.Count > 0 Then
                                 For Each key As String In cancelErrors.Keys
