@@ -111,7 +111,7 @@ Partial Public NotInheritable Class CfdListForm
 
             ' Folio must exist on this table, because the lookups below and the relation at the
             ' end all key on it.
-            If oTransferedLoteRows.Columns.ValorInicial = 0 Then
+            If oTransferedLoteRows.Columns.Count = 0 Then
                 oTransferedLoteRows.Columns.Add("Folio", GetType(String))
                 oTransferedLoteRows.Columns.Add("CFDIUUID", GetType(String))
                 oTransferedLoteRows.Columns.Add("RFCEmisor", GetType(String))
