@@ -50,7 +50,7 @@ Partial Public NotInheritable Class CfdListForm
             End If
 
         Catch ex As Exception
-            '' ok
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -161,8 +161,8 @@ Partial Public NotInheritable Class CfdListForm
                                 End If
 
                                 template.Body = template.Body.Replace("[%Facturas%]", importCFDBAL.CreateHTMLResultBody(drCFDResults)).Replace("[%NombreProveedor%]", host.RazonSocial)
-                                template.Body = template.Body.Replace("[%RFCProvider%]", emailSupplier)
-                                template.Body = template.Body.Replace("[%NameSupplier%]", RFCSupplier)
+                                template.Body = template.Body.Replace("[%RFCProvider%]", RFCSupplier)
+                                template.Body = template.Body.Replace("[%NameSupplier%]", emailSupplier)
 
                                 template.Body = template.Body.Replace("[%Folio%]", Folio)
                                 template.Body = template.Body.Replace("[%Comprobante%]", Comprobante)
@@ -253,6 +253,7 @@ Partial Public NotInheritable Class CfdListForm
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -267,7 +268,7 @@ Partial Public NotInheritable Class CfdListForm
 
             If Not String.IsNullOrEmpty(ofdExcel.FileName) Then
                 Dim dsPagoElectronico As DataSet
-                If ofdExcel.FileName.Contains(".XLSX") Then
+                If ofdExcel.FileName.ToUpperInvariant().Contains(".XLSX") Then
                     dsPagoElectronico = CLS_Excel.GetExcelDataXLSX(ofdExcel.FileName)
                 Else
                     dsPagoElectronico = CLS_Excel.GetExcelData(ofdExcel.FileName)
@@ -285,6 +286,7 @@ Partial Public NotInheritable Class CfdListForm
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -323,7 +325,7 @@ Partial Public NotInheritable Class CfdListForm
             End If
 
         Catch ex As Exception
-            '' ok
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
