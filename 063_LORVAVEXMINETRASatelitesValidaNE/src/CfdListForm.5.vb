@@ -58,11 +58,11 @@ Partial Public NotInheritable Class CfdListForm
                     [Interface].LicenseServiceActive()
 
                     Dim digitalizadorClient = [Interface].GetProject(_guardataProjectId)
-                    _connectionString = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(digitalizadorClient.EbookServer, digitalizadorClient.EbookUser, digitalizadorClient.EbookPassword, digitalizadorClient.EbookDatabase)
 
                     Dim Interface2Guardata As New eFacturasWinForms.CLS_Interface2Guardata
 
                     If digitalizadorClient IsNot Nothing AndAlso digitalizadorClient.Id > 0 Then
+                        _connectionString = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(digitalizadorClient.EbookServer, digitalizadorClient.EbookUser, digitalizadorClient.EbookPassword, digitalizadorClient.EbookDatabase)
 
                         Dim resp As Windows.Forms.DialogResult = MessageBox.Show(String.Format("Esta seguro de querer migrar {0} elementos al Digitalizador?", _invoiceSelection.SelectedCount), LORVAVEX.MINETRA.WinForms.Common.CMessageTitle32.NombreMinetra, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class CfdListForm
                                         TryCast(_invoiceSelection.GetSelectedRow(I), DataRowView)(LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.Constantes.IDMIGRATED) = 1
                                         ' Lets the grid repaint the migrated flag while the loop
                                         ' keeps the UI thread busy.
-                                        Application.DoEvents()
+                                        Me.Refresh()
                                     End If
                                 End If
                             Next
