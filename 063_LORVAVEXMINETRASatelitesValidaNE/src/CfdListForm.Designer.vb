@@ -285,7 +285,8 @@ Partial Class CfdListForm
         'GridColumn46
         '
         Me.GridColumn46.Caption = "Total"
-        Me.GridColumn46.ColumnEdit = Me.RepositoryItemCheckEdit1
+        Me.GridColumn46.DisplayFormat.FormatString = "{0:C}"
+        Me.GridColumn46.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Custom
         Me.GridColumn46.FieldName = "ImporteTotalCFD"
         Me.GridColumn46.Name = "GridColumn46"
         Me.GridColumn46.OptionsColumn.AllowEdit = False
@@ -1222,7 +1223,7 @@ Partial Class CfdListForm
         Me.DateEdit2.Properties.CalendarTimeProperties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton()})
         Me.DateEdit2.Properties.EditValueChangedFiringMode = DevExpress.XtraEditors.Controls.EditValueChangedFiringMode.Buffered
         Me.DateEdit2.Properties.Mask.EditMask = "MM-yyyy"
-        Me.DateEdit2.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.DateEdit2.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.DateTime
         Me.DateEdit2.Properties.Mask.ShowPlaceHolders = False
         Me.DateEdit2.Size = New System.Drawing.Size(123, 20)
         Me.DateEdit2.TabIndex = 9
@@ -1235,7 +1236,7 @@ Partial Class CfdListForm
         Me.DateEdit1.Properties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)})
         Me.DateEdit1.Properties.CalendarTimeProperties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton()})
         Me.DateEdit1.Properties.Mask.EditMask = "MM-yyyy"
-        Me.DateEdit1.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.DateEdit1.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.DateTime
         Me.DateEdit1.Properties.Mask.ShowPlaceHolders = False
         Me.DateEdit1.Size = New System.Drawing.Size(134, 20)
         Me.DateEdit1.TabIndex = 11
