@@ -54,7 +54,7 @@ Partial Public NotInheritable Class CfdiComprobanteForm
             ' returned lDetailCFD.
             lDetailCFD = BALComprobante.GetComprobante(lComprobanteInfo)
 
-            If MessageBox.Show(String.Format("¿Deseas cancelar el Comprobante con folio: " & lDetailCFD.FolioSeries & "-" & lDetailCFD.FolioNumber & "?{0}total de comprobantes seleccionados.{0}Ojo: no tiene vuelta atras; las operaciones no se realizaran hasta que indiques continuar.{0}{0}", Me._gridSelection.SelectedCount), "Advertencia", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            If MessageBox.Show(String.Format("¿Deseas cancelar el Comprobante con folio: {1}-{2}?{0}total de comprobantes seleccionados.{0}Ojo: no tiene vuelta atras; las operaciones no se realizaran hasta que indiques continuar.{0}{0}", vbNewLine, lDetailCFD.FolioSeries, lDetailCFD.FolioNumber), "Advertencia", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
 
 
                 If lDetailCFD.IsCancelled Then
@@ -118,10 +118,10 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                                         Dim objmaestrabal As New CLS_gMaestraBAL
                                         Dim objmaestra As New CLS_gMaestraInfo
                                         ' The repository header is marked cancelled and logged
-                                        ' here, before listerror is inspected. This happens even
-                                        ' when StartCancelacion reported errors for this UUID.
+                                        ' here only when StartCancelacion reported no errors for
+                                        ' this UUID.
                                         objmaestra = objmaestrabal.GetEntityObjectsByUUID(CType(Me._gridSelection.GetSelectedRow(i), DataRowView)("UUID"), sc)
-                                        If objmaestra IsNot Nothing Then
+                                        If objmaestra IsNot Nothing AndAlso (listerror Is Nothing OrElse listerror.Keys.Count = 0) Then
                                             If objmaestra.ID > 0 Then
                                                 objmaestra.IsValid = False
                                                 objmaestra.Cancelado = True
@@ -251,10 +251,9 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                         Dim comprobanteId As String = CType(Me.aaVsitb().GetFocusedRow, DataRowView)("ComprobanteId").ToString
                         Dim uuid As String = CType(Me.aaVsitb().GetFocusedRow, DataRowView)("UUID").ToString
                         SetProgramMessage("Prepare the enable to send  by email")
-                        ' The pattern "[\d]" matches only the first single digit, so a UUID
-                        ' starting "ab12" yields "1". When there is no digit, Val("") is 0 and the
-                        ' trailing-digit fallback is used instead.
-                        fol = Regex.Match(fol, "[\d]").Value
+                        ' The pattern "[\d]+" matches the first whole run of digits. When there
+                        ' is no digit, Val("") is 0 and the trailing-digit fallback is used instead.
+                        fol = Regex.Match(fol, "[\d]+").Value
                         If Val(fol) = 0 Then
                             fol = ExtractTrailingDigits(uuid)
                         End If
@@ -396,18 +395,18 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                             lPago.ComprobanteBookId = idComprobanteBook
                             lPago.ComprobanteId = idComprobante
                             lPago.UUID = lDetailCFD.UUID
-                            ' The history record is inserted whatever PagaComprobante returned.
-                            ' Only the grid update below depends on resultPagado > 0.
-                            lBalPago.Insert(lPago)
+                            ' The history record is inserted only when PagaComprobante
+                            ' returned a positive result, as is the grid update below.
+                            If resultPagado > 0 Then lBalPago.Insert(lPago)
 
                             ' The in-memory row is updated so the grid reflects the change without
-                            ' a reload: Pagado=1, Programada=0, and Estatus copied from the
+                            ' a reload: Pagado=1, Programada=1, and Estatus copied from the
                             ' history record.
                             If resultPagado > 0 Then
                                 'Marca como pagado y programado
                                 CType(Me._gridSelection.GetSelectedRow(i2), DataRowView)("Pagado") = 1
                                 CType(Me._gridSelection.GetSelectedRow(i2), DataRowView)("Estatus") = lPago.Estatus
-                                CType(Me._gridSelection.GetSelectedRow(i2), DataRowView)("Programada") = 0
+                                CType(Me._gridSelection.GetSelectedRow(i2), DataRowView)("Programada") = 1
                                 CType(Me._gridSelection.GetSelectedRow(i2), DataRowView)("Modificado") = 1
                             End If
                         End If
