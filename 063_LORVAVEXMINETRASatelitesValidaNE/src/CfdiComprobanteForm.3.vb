@@ -242,7 +242,7 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                         Dim XMLNombre = TryCast(Me._gridSelection.GetSelectedRow(i), DataRowView)("XMLFile").ToString()
                         If (Not (ltTemplate Is Nothing)) AndAlso ltTemplate.Id > 0 AndAlso Not String.IsNullOrEmpty(XMLNombre) Then
                             'Separar por ";" para definir si cuenta con más de un correo.
-                            Dim listaCorresOperacion As String() = Split(XMLNombre, ";")
+                            Dim listaCorresOperacion As String() = Split(CorreosOperacion, ";")
                             Dim listaCorresOperacionList As List(Of String) = New List(Of String)
 
                             'Verificación para correos con más de un correo
@@ -266,12 +266,12 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                                 ltTemplate.Body = ltTemplate.Body.Replace("[ComprobanteTabla]", importCFDBAL.CreateHTMLResultBody(resultArr)) _
                                                                  .Replace("[ClienteEmisor]", empresaInfo.RazonSocial)
                                 ltTemplate.Body = ltTemplate.Body.Replace("[nombreProveedor]", CorreosOperacion)
-                                ltTemplate.Body = ltTemplate.Body.Replace("[fechaCreacion]", serie)
-                                ltTemplate.Body = ltTemplate.Body.Replace("[rutaArchivo]", fechaCreacion)
+                                ltTemplate.Body = ltTemplate.Body.Replace("[fechaCreacion]", fechaCreacion)
+                                ltTemplate.Body = ltTemplate.Body.Replace("[rutaArchivo]", XMLNombre)
                                 ltTemplate.Body = ltTemplate.Body.Replace("[serieyfolio]", folio)
 
 
-                                ltTemplate.Subject = ltTemplate.Subject.Replace("[rutaArchivo]", fechaCreacion)
+                                ltTemplate.Subject = ltTemplate.Subject.Replace("[rutaArchivo]", XMLNombre)
                                 ltTemplate.Subject = ltTemplate.Subject.Replace("[serieyfolio]", folio)
 
                                 'Reemplazar los elementos del correo destinado al Consultor
@@ -380,7 +380,8 @@ Partial Public NotInheritable Class CfdiComprobanteForm
 
             End If
 
-        Catch
+        Catch ex As Exception
+            MessageBox.Show("Error al enviar el correo electrónico." + ex.Message, "Facturación electrónica", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -443,7 +444,7 @@ Partial Public NotInheritable Class CfdiComprobanteForm
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show("No se pudo guardar el comentario." + ex.Message, "Facturak", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
