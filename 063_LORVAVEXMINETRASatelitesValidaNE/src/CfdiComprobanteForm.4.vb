@@ -64,7 +64,6 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                     ' The invoice is reloaded, so the cancelled, paid and scheduled checks use the
                     ' loaded record, not the grid values.
                     Comprobante = ComprobanteBAL.GetComprobante(Comprobante_New)
-                    Comprobante.FolioSeries = "73711079 HGO"
                     ' Cancelled is checked first, so a cancelled invoice gets that message even if
                     ' it is also paid or scheduled.
                     If Comprobante.IsCancelled Then
@@ -161,6 +160,7 @@ Partial Public NotInheritable Class CfdiComprobanteForm
             End Try
         End If
 
+        Return bActualizado
     End Function
 
 
