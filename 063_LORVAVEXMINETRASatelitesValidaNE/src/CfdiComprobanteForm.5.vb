@@ -240,6 +240,7 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                 ' Falls back to the license service when the local system has no record of the
                 ' project.
                 If oProjectInfo Is Nothing Then oProjectInfo = guardata.GetProject(_LoadGeneralConfigurationInfo.IdGuardataProject)
+                If oProjectInfo Is Nothing Then Return 0
 
 
                 sConecctionString = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString( _
