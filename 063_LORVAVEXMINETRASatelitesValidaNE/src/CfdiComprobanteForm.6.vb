@@ -91,6 +91,7 @@ Partial Public NotInheritable Class CfdiComprobanteForm
             If ml() <> String.Empty Then
                 dvSOC.RowFilter = String.Format(StringResources.a(-254471722), ml())
             End If
+            tablatempSOC = dvSOC.ToTable()
             tablatempSOC = mComprobanteBAL.RemoverSeriePago(tablatempSOC, tablaPagos)
             ' The year and month are filled only in mode 0. The dates in ssds are filled only in
             ' mode 1, and the other slots stay empty strings.
