@@ -15,7 +15,7 @@ Imports DevExpress.XtraGrid.Views.Grid
 Partial Public NotInheritable Class CfdiImportRibbonForm
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
-    Private Sub tsbtnOculta_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles RibbonControl.Click
+    Private Sub tsbtnOculta_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles tsbtnOculta.ItemClick
         Try
             Dim auxiliar As Boolean = False
             Dim IdComprobanteBook As Integer
@@ -351,7 +351,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
                 gvComprobantes.BestFitColumns()
                 gvDetalles.OptionsMenu.ShowAutoFilterRowItem = False
                 gvDetalles.OptionsView.ShowAutoFilterRow = True
-                gcComprobantes.DataSource = DS.Tables("Facturas")
+                gcComprobantes.DataSource = dv
                 If Not IsNothing(gcComprobantes.DataSource) Then
                     Me.tsbtnOculta.Enabled = True
                 Else
@@ -375,13 +375,13 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
             If gvComprobantes.RowCount > 0 AndAlso gvComprobantes.GetFocusedRow IsNot Nothing Then
                 Dim RFC As String = CType(gvComprobantes.GetFocusedRow, Data.DataRowView)("XMLrfc").ToString()
                 Dim Folio As String = CType(gvComprobantes.GetFocusedRow, Data.DataRowView)("FolioFiscal").ToString()
-                Dim UUID As String = "Comprobante"
+                Dim UUID As String = CType(gvComprobantes.GetFocusedRow, Data.DataRowView)("XMLUUID").ToString()
                 Dim XMLDate As String = CType(gvComprobantes.GetFocusedRow, Data.DataRowView)("FechaEmision").ToString()
                 Dim Importe As String = CType(gvComprobantes.GetFocusedRow, Data.DataRowView)("ImporteTotal").ToString()
                 SetProgramMessage("Sending Recibo...")
                 Dim strComandoImportacion As String = "ExternalComandExecute"
                 ' Fields are joined with commas and no quoting.
-                Dim strParameterImportation As String = String.Format("{0},{1},{2},{3},{4},{5}", LORVAVEX.EVRERA.[GLOBAL].gUsuario.Login, LORVAVEX.EVRERA.[GLOBAL].gUsuario.Password, "ReceiptUpper", RFC, UUID, Folio, XMLDate, Importe)
+                Dim strParameterImportation As String = String.Format("{0},{1},{2},{3},{4},{5},{6},{7}", LORVAVEX.EVRERA.[GLOBAL].gUsuario.Login, LORVAVEX.EVRERA.[GLOBAL].gUsuario.Password, "ReceiptUpper", RFC, UUID, Folio, XMLDate, Importe)
 
                 Call LaunchExternalTool(strComandoImportacion, strParameterImportation)
 
