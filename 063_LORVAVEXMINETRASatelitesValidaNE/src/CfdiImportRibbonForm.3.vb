@@ -99,6 +99,8 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("No fue posible ejecutar la aplicación --" & applicationPath, "Aviso", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+        Finally
+            processo.Dispose()
         End Try
 
     End Sub
@@ -123,6 +125,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
             comprobante.ComprobanteBookId = CInt(row.Item("GCEmisorBookId").ToString)
 
             comprobante = BLL.GetComprobante(row.Item("GCCFDXML").ToString, "2")
+            canceladoAnterior = comprobante.IsCancelled
             Dim estatus = BLL.EstatusAnteSAT(comprobante.EmisorRFC, comprobante.ReceptorRfc, 0, comprobante.UUID)
             If comprobante.FolioSeries = "Sin Serie" Then
                 comprobante.FolioSeries = ""
@@ -159,8 +162,8 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
                 If BLL.SetComprobanteVigente(comprobante) > 0 Then
                     comprobante = BLL.GetComprobante(comprobante.UUID, "2")
                     cancelado = comprobante.IsCancelled
-                    ' canceladoAnterior stays False in this method, so SyncInvoice runs whenever
-                    ' the reloaded record is cancelled.
+                    ' canceladoAnterior holds the state loaded before this run, so SyncInvoice runs
+                    ' only when the reloaded record's cancellation state changed.
                     If canceladoAnterior <> cancelado Then
                         SyncInvoice(comprobante)
                     End If
@@ -212,9 +215,9 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
                     project = licenseProxy.GetProject(Me._guardataProjectId)
                 End If
 
-                Me._ebookConnectionString = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(project.EbookServer, project.EbookUser, project.EbookPassword, project.EbookDatabase)
                 Dim guardata As LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.CLS_Interface2Guardata = New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.CLS_Interface2Guardata
                 If project IsNot Nothing AndAlso project.Id > 0 Then
+                    Me._ebookConnectionString = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(project.EbookServer, project.EbookUser, project.EbookPassword, project.EbookDatabase)
 
                     If MessageBox.Show(String.Format("¿Desea enviar al repositorio de XML,PDF o Imagen de ebook {0} factura(s)?", Me._checkMarksSelection.SelectedCount), "Aviso", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         Dim index As Integer, imported As Integer = 0
@@ -334,10 +337,10 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
             Dim r As ConsultaCFDIServiceClient = New ConsultaCFDIServiceClient
             Using r
 
-                ' The query escapes only "&" in the issuer RFC, because a raw "&" would split the
+                ' The query escapes only "&" in the issuer and receiver RFCs, because a raw "&" would split the
                 ' parameter. Total is padded to 10 integer digits and 6 decimals, so 1234.5
                 ' becomes "0000001234.500000".
-                Dim parameters As String = String.Format("?re={0}&rr={1}&tt={2}&id={3}", comprobante.EmisorRFC.Replace("&", "%26"), comprobante.ReceptorRfc, Convert.ToDecimal(comprobante.Total).ToString("0000000000.000000"), comprobante.UUID.ToString.Trim)
+                Dim parameters As String = String.Format("?re={0}&rr={1}&tt={2}&id={3}", comprobante.EmisorRFC.Replace("&", "%26"), comprobante.ReceptorRfc.Replace("&", "%26"), Convert.ToDecimal(comprobante.Total).ToString("0000000000.000000"), comprobante.UUID.ToString.Trim)
                 Dim acuse As Acuse = r.Consulta(parameters)
 
                 ' A Nothing response or any exception returns False. Every state other than
