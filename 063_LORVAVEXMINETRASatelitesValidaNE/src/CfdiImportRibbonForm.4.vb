@@ -147,7 +147,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
                             Operation = New CLS_OperacionInfo
                             Operation = OperationBal.GetOperacionByComprobante(CfdEFSerieInfo, cfd.OperationBookId, cfd.OperationId)
                             Dim confirmed As Boolean = True
-                            If String.IsNullOrEmpty(Operation.PDFFile) = False Then
+                            If Not Operation Is Nothing AndAlso String.IsNullOrEmpty(Operation.PDFFile) = False Then
                                 If MessageBox.Show("Hay un archivo pdf, desea remplazarlo?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
                                     confirmed = False
                                 End If
@@ -332,8 +332,9 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
 
             End If
 
-        Catch
-
+        Catch ex As Exception
+            MessageBox.Show("Ocurrió un error al enviar los avisos." & vbCrLf & ex.Message, "Error", MessageBoxButtons.OK,
+                            MessageBoxIcon.Error)
         End Try
 
     End Sub
