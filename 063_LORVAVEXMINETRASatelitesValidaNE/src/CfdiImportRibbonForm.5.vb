@@ -48,22 +48,23 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
                         Dim dr As DataRow
 
                         dr = _exportTable.NewRow()
+                        Dim rowHandle As Integer = gvCommon.FindRow(_checkMarksSelection.GetSelectedRow(i))
 
                         For Each GridColumn As DevExpress.XtraGrid.Columns.GridColumn In gvCommon.VisibleColumns
                             Select Case GridColumn.FieldName
                                 Case ncPRH0040
                                 Case "op1"
-                                    If String.IsNullOrEmpty(CStr(gvCommon.GetRowCellValue(i, GridColumn.FieldName))) Then
-                                        dr(ncPRH0075) = gvCommon.GetRowCellValue(i, GridColumn.FieldName)
+                                    If String.IsNullOrEmpty(CStr(gvCommon.GetRowCellValue(rowHandle, GridColumn.FieldName))) Then
+                                        dr(ncPRH0075) = gvCommon.GetRowCellValue(rowHandle, GridColumn.FieldName)
                                     Else
-                                        If gvCommon.GetRowCellValue(i, GridColumn.FieldName) = "0" Then
+                                        If gvCommon.GetRowCellValue(rowHandle, GridColumn.FieldName) = "0" Then
                                             dr(ncPRH0075) = ncPHR0958
                                         Else
                                             dr(ncPRH0075) = ncPRH0075
                                         End If
                                     End If
                                 Case Else
-                                    dr(GridColumn.FieldName) = gvCommon.GetRowCellValue(i, GridColumn.FieldName)
+                                    dr(GridColumn.FieldName) = gvCommon.GetRowCellValue(rowHandle, GridColumn.FieldName)
                             End Select
                         Next
 
