@@ -544,7 +544,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
         '
         Me.XtraGridView2.Columns.AddRange(New DevExpress.XtraGrid.Columns.GridColumn() {Me.GridColumn17, Me.DetailsGridColumn1Marca, Me.GridColumn9, Me.GridColumn10, Me.GridColumn11, Me.GridColumn12, Me.GridColumn13, Me.GridColumn14, Me.GridColumn15, Me.GridColumnFechaContabilizacion, Me.GridColumn35, Me.GridColumn23, Me.GridColumn30, Me.GridColumn22, Me.GridColumn16, Me.GridColumn21, Me.GridColumn109, Me.GridColumn27, Me.GridColumn18, Me.GridColumn24, Me.GridColumn25, Me.GridColumn26, Me.GridColumn28, Me.GridColumn29, Me.GridColumn31, Me.GridColumn32, Me.GridColumn33, Me.GridColumn34, Me.GridColumn36, Me.GridColumn37, Me.GridColumn38, Me.GridColumn39, Me.GridColumn40, Me.GridColumn41, Me.GridColumn42, Me.GridColumn19, Me.GridColumn20, Me.GridColumn43, Me.GridColumn53})
         Me.XtraGridView2.GridControl = Me.GridControl1
-        Me.XtraGridView2.GroupSummary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "DetailsGridColumnMarcar", Me.GridColumn36, String.Empty), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "ValorMasImp", Me.GridColumn15, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "BaseImp1", Me.GridColumn35, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Ice", Me.GridColumn23, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "ValorImp", Me.GridColumn30, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "TotalGeneral", Me.GridColumn22, "{0:#,##0.00}")})
+        Me.XtraGridView2.GroupSummary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Contabilizado", Me.GridColumn36, String.Empty), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Base15%", Me.GridColumn15, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "BaseImp1", Me.GridColumn35, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "VlrImpIva", Me.GridColumn23, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Base0%", Me.GridColumn30, "{0:#,##0.00}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "ImporteTotal", Me.GridColumn22, "{0:#,##0.00}")})
         Me.XtraGridView2.Name = "XtraGridView2"
         Me.XtraGridView2.OptionsView.ShowFooter = True
         '
@@ -657,7 +657,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
         Me.GridColumn15.Name = "GridColumn15"
         Me.GridColumn15.OptionsColumn.AllowEdit = False
         Me.GridColumn15.OptionsColumn.ReadOnly = True
-        Me.GridColumn15.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "ValorMasImp", "{0:#,##0.00}")})
+        Me.GridColumn15.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Base15%", "{0:#,##0.00}")})
         Me.GridColumn15.Visible = True
         Me.GridColumn15.VisibleIndex = 8
         Me.GridColumn15.Width = 52
@@ -723,7 +723,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
         Me.GridColumn22.Name = "GridColumn22"
         Me.GridColumn22.OptionsColumn.AllowEdit = False
         Me.GridColumn22.OptionsColumn.ReadOnly = True
-        Me.GridColumn22.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "TotalGeneral", "{0:#,##0.00}")})
+        Me.GridColumn22.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "ImporteTotal", "{0:#,##0.00}")})
         Me.GridColumn22.Visible = True
         Me.GridColumn22.VisibleIndex = 11
         Me.GridColumn22.Width = 52
@@ -737,7 +737,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
         Me.GridColumn16.Name = "GridColumn16"
         Me.GridColumn16.OptionsColumn.AllowEdit = False
         Me.GridColumn16.OptionsColumn.ReadOnly = True
-        Me.GridColumn16.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "RetencionIva", "{0:#,##0.00}")})
+        Me.GridColumn16.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "ValorRetIva", "{0:#,##0.00}")})
         Me.GridColumn16.Width = 43
         '
         'GridColumn21
