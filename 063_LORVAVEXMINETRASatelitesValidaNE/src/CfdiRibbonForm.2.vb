@@ -192,9 +192,9 @@ Partial Public NotInheritable Class CfdiRibbonForm
                 ' the new row starts unchecked.
                 Dim DtbAux As DataTable = BAL.GetDBTable("Minetra_Pagos_Comprobantes", "Id", strQueryCheckRelation)
                 For Each _drAux As DataRow In DtbAux.Rows
-                    Dim _drV() As DataRow = _dataTable.Select(String.Format("Id like '%{0}%'", _drAux("Id")))
+                    Dim _drV() As DataRow = _dataTable.Select(String.Format("Id = '{0}'", _drAux("Id").ToString().Replace("'", "''")))
                     If _drV Is Nothing OrElse _drV.Length <= 0 Then
-                        Dim drXda() As DataRow = Dtb.Select(String.Format("Id like '%{0}%'", _drAux("Id")))
+                        Dim drXda() As DataRow = Dtb.Select(String.Format("Id = '{0}'", _drAux("Id").ToString().Replace("'", "''")))
                         If drXda IsNot Nothing AndAlso drXda.Length > 0 Then
                             Dim dtrow As DataRow
                             dtrow = _dataTable.NewRow
@@ -396,14 +396,11 @@ Partial Public NotInheritable Class CfdiRibbonForm
                             historial.ComprobanteBookId = bookId
                             historial.ComprobanteId = id
                             historial.UUID = cp.UUID
-                            ' The history row is written before resultado is checked, so it is
-                            ' inserted whether or not the update reported changed rows.
-                            otro.Insert(historial)
-
-                            ' The grid row is updated only when the update reports at least one
-                            ' affected row. The success message below appears only if this
-                            ' happened for at least one invoice.
+                            ' The history row and the grid row are written only when the update
+                            ' reports at least one affected row. The success message below appears
+                            ' only if this happened for at least one invoice.
                             If resultado > 0 Then
+                                otro.Insert(historial)
                                 TryCast(_checkMarksSelection.GetSelectedRow(i), DataRowView)("EstadoPagado") = 1
                                 TryCast(_checkMarksSelection.GetSelectedRow(i), DataRowView)("EstadoPagadoTexto") = historial.Estatus
                                 TryCast(_checkMarksSelection.GetSelectedRow(i), DataRowView)("Estado") = 0
