@@ -51,9 +51,9 @@ Partial Public NotInheritable Class CfdiRibbonForm
 
     Private Sub asignarFiltrosPorAgrupacion(ByRef views As DataTable)
         Try
-            If views IsNot Nothing And views.Rows.Count > 0 Then
+            If views IsNot Nothing AndAlso views.Rows.Count > 0 Then
                 Dim gp As DataTable = New CLS_UsuarioAgrupacion_BAL().getGroupByUser(LORVAVEX.EVRERA.GLOBAL.gUsuario.Login)
-                If gp IsNot Nothing And gp.Rows.Count > 0 Then
+                If gp IsNot Nothing AndAlso gp.Rows.Count > 0 Then
                     Dim codigosAgrupacion As String = String.Empty
                     For Each item As DataRow In gp.Rows
                         ' Each code is wrapped in single quotes with embedded quotes doubled, so
@@ -70,8 +70,11 @@ Partial Public NotInheritable Class CfdiRibbonForm
                 End If
 
             End If
-        Catch
-
+        Catch ex As Exception
+            If views IsNot Nothing Then
+                views.DefaultView.RowFilter = "1 = 0"
+            End If
+            MessageBox.Show(String.Format("Error al asignar filtros por agrupación: {0}", ex.Message), "ValidaNET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
     End Sub
