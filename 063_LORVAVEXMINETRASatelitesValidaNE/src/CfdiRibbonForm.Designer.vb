@@ -341,7 +341,8 @@ Partial Public NotInheritable Class CfdiRibbonForm
         'clmTotal2
         '
         Me.clmTotal2.Caption = "P.V.P."
-        Me.clmTotal2.ColumnEdit = Me.RepositoryItemCheckEdit2
+        Me.clmTotal2.DisplayFormat.FormatString = "{0:c}"
+        Me.clmTotal2.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Custom
         Me.clmTotal2.FieldName = "Total"
         Me.clmTotal2.Name = "clmTotal2"
         Me.clmTotal2.OptionsColumn.AllowEdit = False
