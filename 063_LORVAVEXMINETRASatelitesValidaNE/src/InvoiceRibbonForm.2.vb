@@ -29,8 +29,8 @@ Partial Public NotInheritable Class InvoiceRibbonForm
             ' keeps its previous data.
             Dim _bookId As Integer = CInt(BarEditItem_Vsita.EditValue.ToString())
 
-            ' Only years after 2008 pass; 2008 itself is rejected.
-            If _year <= 2008 Then
+            ' Years from 2008 onward pass; earlier years are rejected.
+            If _year < 2008 Then
                 MessageBox.Show("Debe especificar el año a partir de 2008 o mas", "Envio de correos", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return
             End If
@@ -137,8 +137,8 @@ Partial Public NotInheritable Class InvoiceRibbonForm
             ' Then we create a dataset object and add the two tables to the dataset
 
             _dtComprobantes.TableName = "CPD1"
-            ' "CPD1" is the name used later to pick the grid's data source; renaming one means
-            ' renaming the other.
+            ' "CPD1" names the parent table in the DataSet; the grid is bound to its sorted,
+            ' filtered view.
             _invoiceTable.TableName = "CLIENTE"
 
             Dim _ds As New DataSet("LORVAVEX")
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class InvoiceRibbonForm
             grdRecepcionPagosView.BestFitColumns()
 
             ' Here we set the datasource asking for the cliente relationship
-            grdRecepcionPagos.DataSource = _ds.Tables("CPD1")
+            grdRecepcionPagos.DataSource = _dtComprobantesView
 
             If Not IsNothing(grdRecepcionPagos.DataSource) Then
                 btnSendMails.Enabled = True
