@@ -114,7 +114,7 @@ Partial Public NotInheritable Class InvoiceRibbonForm
 
                                                 Dim oHash As Hashtable = New Hashtable()
 
-                                                oHash.Add("@ClaveProveedor", emailSupplierString)
+                                                oHash.Add("@ClaveProveedor", TryCast(Me._gridSelection.GetSelectedRow(index), DataRowView)("ClaveProveedor").ToString().Trim())
                                                 oHash.Add("@UUID", uuidTempDocument)
 
                                                 Dim execpath As String = String.Format("{0}\CustomerEmailTempFiles", Application.StartupPath)
@@ -197,7 +197,7 @@ Partial Public NotInheritable Class InvoiceRibbonForm
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "_CaptionWarning", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
