@@ -14,6 +14,7 @@ Partial Public NotInheritable Class MainRibbonForm
         ' ShowDialog is modal, so this handler returns and the ribbon takes input again only after
         ' the dialog closes. Each click builds a new instance.
         formFacturar.ShowDialog()
+        formFacturar.Dispose()
     End Sub
 
     Private Sub ApplyToThisForm(sender As Object, e As ItemClickEventArgs)
@@ -65,6 +66,7 @@ Partial Public NotInheritable Class MainRibbonForm
     Private Sub ShowConfigurationDialog(sender As Object, e As ItemClickEventArgs)
         Dim formConfiguracion As New ConfigurationForm
         formConfiguracion.ShowDialog()
+        formConfiguracion.Dispose()
     End Sub
 
     Private Sub ShowSearchDialog(sender As Object, e As ItemClickEventArgs)
@@ -80,7 +82,9 @@ Partial Public NotInheritable Class MainRibbonForm
     Private Sub ShowTypeSourceDialog(sender As Object, e As ItemClickEventArgs)
         ' SourceDataFrom is set in the object initializer, so it is already Database when
         ' ShowDialog runs.
-        Dim result As DialogResult = (New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.xFEC820110() With {.SourceDataFrom = LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.xFEC820110.TypeSource.Database}).ShowDialog()
+        Using formTipo As New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.xFEC820110() With {.SourceDataFrom = LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.xFEC820110.TypeSource.Database}
+            Dim result As DialogResult = formTipo.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ShowOptionsDialog(sender As Object, e As ItemClickEventArgs)
@@ -88,6 +92,7 @@ Partial Public NotInheritable Class MainRibbonForm
         ' The Excel export mode is set before ShowDialog, so it is in place when the dialog opens.
         formExportar.a(ExportDialog.ExportMode.Excel)
         Dim result As DialogResult = formExportar.ShowDialog()
+        formExportar.Dispose()
     End Sub
 
     Private Sub RunShutdownAction(sender As Object, e As ItemClickEventArgs)
