@@ -192,7 +192,6 @@ Namespace My
                             Else
                                 AppActions.ProcesaDescargasManuales(Nothing, False, String.Empty)
                             End If
-                            AppActions.ProcesaDescargasManuales(Nothing, False, String.Empty)
                             End
                         Case "--DESCARGASMANUALESEMPRESA"
                             Try
@@ -211,6 +210,7 @@ Namespace My
                                     End If
                                 End If
                             Catch exDescargas As Exception
+                                MessageBox.Show("Error: " & exDescargas.Message)
                             End Try
                             End
                         Case "--REPORTEPENDPORENTREGAREC"
