@@ -177,9 +177,8 @@ Namespace BusinessLayer.AssemblyStructures
                 CLS_ReceivedComprobanteBAL.VerifyMailTemplate()
 
                 ' This single commit covers every step above, and any exception reaching the Catch
-                ' rolls back instead. CreateFavoritesRibbonConfiguration and
-                ' InitializeDataStructure catch their own errors, so a failure inside them does
-                ' not stop this commit.
+                ' rolls back instead. CreateFavoritesRibbonConfiguration catches its own errors,
+                ' so a failure inside it does not stop this commit.
                 CHKCon.CloseWithCommit()
             Catch ex As Exception
                 ' Rollback happens only once the shared helper holds connections. A failure before
@@ -330,9 +329,10 @@ EndModule:
                     For Each itemName In lstDefaultItems
                         entConfig = New CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo()
 
-                        ' GetValue(0) throws when no option has exactly this menu_opciones text.
-                        ' That ends the loop; the parent rows inserted above are not removed here.
-                        Dim menuItem = DirectCast(optionsMenu.Select(String.Format("menu_opciones='{0}'", itemName)).GetValue(0), DataRow)
+                        ' An item with no option of exactly this menu_opciones text is skipped.
+                        Dim menuRows = optionsMenu.Select(String.Format("menu_opciones='{0}'", itemName))
+                        If menuRows.Length = 0 Then Continue For
+                        Dim menuItem = DirectCast(menuRows.GetValue(0), DataRow)
                         ' Columns are read by position: 0 is the option id and 1 is its
                         ' description.
                         Dim menuOptionId = CInt(menuItem(0))
@@ -527,20 +527,20 @@ EndModule:
                     Dim headerCOMP As String = dao.GetHeaderTableName("CFDI_BITACORA")
 
                     Dim sp_QueryCancel As String = String.Empty
-                    sp_QueryCancel = headerCOMP & ".estatus_comp,'Sin Estado')"
+                    sp_QueryCancel = "ISNULL(" & headerCOMP & ".estatus_comp,'Sin Estado')"
 
                     Dim sQuery = "SELECT CFDI_ID," &
                                         "CFDI_FECHA_EMISION," &
                                         "CFDI_FORMA_PAGO," &
                                         "'" & StrDup(80, "-") & "' RFCB," &
-                                        Header & "." & sp_QueryCancel &
+                                        sp_QueryCancel &
                                         " AS SATUS,''AS STATUSNOMINA,''AS STATUSCANCEL,'" & StrDup(120, "-") & "' ES_PAC" &
                                     " FROM " & headerCOMP &
                                     " WHERE 1=0" & vbNewLine &
                                     " ORDER BY CFDI_BITACORA.ya_cancelado,CFDI_SERIE,CFDI_BITACORA.CFDI_FOLIO,CFDI_BITACORA.CFDI_FECHA_EMISION DESC"
 
 
-                    sQuery += " GO " & vbNewLine
+                    sQuery += vbNewLine & "GO" & vbNewLine
 
                     sQuery += " /*******************************************************************" & vbNewLine &
                               "   ACTUALIZACION DE REPORTES DOCUMENTOS ELECTRONICOS RECIBIDOS " & vbNewLine &
@@ -574,6 +574,9 @@ EndModule:
                 End If
 
             Catch ex As Exception
+                Dim msgerror = String.Format("Error al inicializar la estructura de datos [ValidaNET] --> {0}", ex.Message)
+                Console.WriteLine(msgerror)
+                Throw New Exception(msgerror)
             End Try
 
         End Sub
