@@ -543,8 +543,8 @@ Namespace BusinessLayer.AssemblyStructures
         End Function
         ''' <summary>
         ''' Unlike the other four books, this one never sets IsForModule or ModuleName, so both keep
-        ''' CLS_BookInfo's defaults. Its error text and its book Description are the same as those
-        ''' of the per-application book, so the two cannot be told apart from the message alone.
+        ''' CLS_BookInfo's defaults. Its error text is the same as that of the per-application
+        ''' book, so the two cannot be told apart from the message alone.
         ''' </summary>
         Public Function GetNotasObservacionesBookStructure(_AssemblyName As String) As CLS_BookStructure
             Try
@@ -556,7 +556,7 @@ Namespace BusinessLayer.AssemblyStructures
                     l_BookInfo.InitialFolio = 1
                     l_BookInfo.LastUser = gUsuario.Login
                     l_BookInfo.Name = "ENT_NOTA_OBSERVACIONES"
-                    l_BookInfo.Description = "Tipo de Documetos por Aplicacion"
+                    l_BookInfo.Description = "Notas Observaciones Digitalizacion"
                     l_BookInfo.Status = CLS_BookInfo.eStatus.ABIERTO
 
                     Dim l_Fields As New CLS_Template_Field_Collection
