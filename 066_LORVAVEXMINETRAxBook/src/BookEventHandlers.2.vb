@@ -168,14 +168,14 @@ Partial Public Class BookEventHandlers
                             ' 'Debito' side.
                             DTTS = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT " & DTTs_.Rows(0)("pagaIva").ToString.Trim & " FROM [dbo].[uFn_Documents_Resume] ('{0}','Debito')", idCuenta.Replace("'", "''")), PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
                             If Not DTTS Is Nothing AndAlso DTTS.Rows.Count > 0 Then
-                                If Row("fecVencimient") = 0 Then
+                                If IsDBNull(Row("fecVencimient")) OrElse Row("fecVencimient").ToString() = "0" Then
                                     If Not IsDBNull(DTTS.Rows(0)("FechaPagoOriginal")) Then
                                         Row("fecVencimient") = CDbl(DTTS.Rows(0)("FechaPagoOriginal").ToString)
                                     Else
                                         Row("fecVencimient") = 0
                                     End If
                                 End If
-                                If Row("fecPago") = 0 Then
+                                If IsDBNull(Row("fecPago")) OrElse Row("fecPago").ToString() = "0" Then
                                     If Not IsDBNull(DTTS.Rows(0)("FechaPago")) Then
                                         Row("fecPago") = CDbl(DTTS.Rows(0)("FechaPago").ToString)
                                     Else
