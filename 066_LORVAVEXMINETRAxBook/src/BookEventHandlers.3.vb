@@ -50,9 +50,9 @@ Partial Public Class BookEventHandlers
                     Dim domEnc As New BusinessLayer.CLS_Book_Document(New CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBook("EN"))
                     ' domEnc is the EN document numbered by the first matching header row. Its
                     ' dtDet is the order detail adjusted below.
-                    domEnc.SetNumDocto(CInt(domNaturaleza.HeaderTable.Rows(0)(ConstantsConceptos.ConstantsEncabezado.NumDcto)))
 
                     If (domNaturaleza.HeaderTable IsNot Nothing AndAlso domNaturaleza.HeaderTable.Rows.Count > 0) Then
+                        domEnc.SetNumDocto(CInt(domNaturaleza.HeaderTable.Rows(0)(ConstantsConceptos.ConstantsEncabezado.NumDcto)))
                         'Verifico si el documento actual existe en la naturaleza:
                         Dim numDoctoNatural As Integer
                         ' numDoctoNatural stays 0 when the cell is empty, and 0 selects the
@@ -117,9 +117,12 @@ Partial Public Class BookEventHandlers
 
                                                 'Obtengo las cantidades facturadas:
                                                 If (numDoctoNatural <> 0) Then
-                                                    sql = String.Format("SELECT SUM(CantidadDev) FROM Evrera.dbo.[SalidasDetalle] WHERE NumDcto <> {0} AND NumNatural = '{1}'", numDoctoNatural, drPedido(ConstantsConceptos.ConstantsDetalle.CodProducto).ToString().Replace("'", "''"))
+                                                    sql = String.Format("SELECT SUM(CantidadDev) FROM Evrera.dbo.[SalidasDetalle] WHERE NumDcto <> {0} AND NumNatural = '{1}' AND [{2}] = '{3}'", numDoctoNatural, lngNumNatural.Replace("'", "''"), ConstantsConceptos.ConstantsDetalle.CodProducto, drPedido(ConstantsConceptos.ConstantsDetalle.CodProducto).ToString().Replace("'", "''"))
                                                     Dim numCantFacturada As Double = 0
-                                                    numCantFacturada = CDbl(SqlHelper.ExecuteScalar(sql, CONFIG.SystemConnectionString))
+                                                    Dim objCantFacturada As Object = SqlHelper.ExecuteScalar(sql, CONFIG.SystemConnectionString)
+                                                    If objCantFacturada IsNot Nothing AndAlso Not IsDBNull(objCantFacturada) Then
+                                                        numCantFacturada = CDbl(objCantFacturada)
+                                                    End If
                                                     ' Example: pending 10, invoiced elsewhere 2, entered
                                                     ' 5 gives a pending amount of 7.
                                                     drPedido(ConstantsConceptos.ConstantsDetalleDev.CantidadDev) = drPedido(ConstantsConceptos.ConstantsDetalleDev.CantidadDev) + numCantFacturada - CDbl(drDevolucion(ConstantsConceptos.ConstantsDetalle.Cantidad).ToString())
@@ -248,10 +251,10 @@ Partial Public Class BookEventHandlers
                                         End If
                                     Next
                                 End If
-                            End If
 
-                            'Si todo se efectuo entonces retorno verdadero:
-                            Return True
+                                'Si todo se efectuo entonces retorno verdadero:
+                                Return True
+                            End If
                         End If
                     End If
                 End If
@@ -367,10 +370,9 @@ Partial Public Class BookEventHandlers
                             ValorDesc = rowDet("ValorDescuento")
                             Dim PorcMaximoDesc As Double = rowDet("DescuentoMax")
                             rowDet("PrecioSinDecuento") = Total - ValorDesc
-                            ' Total is overwritten on the next line. If this check runs again,
-                            ' TotalU receives the discount value rather than the original total.
+                            ' TotalU receives a copy of the line total, and Total keeps its value,
+                            ' so running this check again gives the same result.
                             rowDet("TotalU") = rowDet("Total")
-                            rowDet("Total") = rowDet("ValorDescuento")
 
 
                             ' The discount value is compared with DescuentoMax as given, with no
