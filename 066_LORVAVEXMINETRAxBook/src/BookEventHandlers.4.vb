@@ -22,7 +22,7 @@ Partial Public Class BookEventHandlers
         Try
             'Buscar el precio del código en la tabla DB
             Dim oPrecio As Object = SqlHelper.ExecuteScalar(String.Format("SELECT Precio FROM " & nombreTabla & " WHERE " & CLS_BaseConstants.STR_FLD_CODIGO & " = '{0}'", Convert.ToString(code).Replace("'", "''")), CONFIG.SystemConnectionString)
-            If Not IsDBNull(oPrecio) Then
+            If oPrecio IsNot Nothing AndAlso Not IsDBNull(oPrecio) Then
                 ' The text of the value is converted to Double through implicit conversion, so it
                 ' depends on the current culture's number format.
                 byPrecioProducto = oPrecio.ToString()
@@ -32,7 +32,7 @@ Partial Public Class BookEventHandlers
             ' row. For example, 12.34561 and 12.34559 both become 12.3456 and match. If the
             ' catalogue has no price, the stored price stays 0, so any nonzero grid price is
             ' marked.
-            If Math.Round(byPrecioProducto, 4) <> Math.Round(CDbl(grdProductos.Item(constFldPrecio, numFila).Value), 4) Then
+            If Math.Round(byPrecioProducto, 4) <> Math.Round(CDbl(If(IsDBNull(grdProductos.Item(constFldPrecio, numFila).Value), 0, grdProductos.Item(constFldPrecio, numFila).Value)), 4) Then
                 grdProductos.Item(constFldPrecio, numFila).Style = styleMismatch
                 indexRow += 1
             End If
@@ -116,10 +116,10 @@ Partial Public Class BookEventHandlers
             End If
 
             'Recuperemos el datatable del grid original de productos
-            currentFilter = CType(grdInventariosConciliados.DataSource, DataTable).Select(String.Empty, String.Empty, DataViewRowState.CurrentRows)
+            currentFilter = CType(grdInventariosConciliados.DataSource, DataTable).Select(String.Empty, CType(grdInventariosConciliados.DataSource, DataTable).DefaultView.Sort, DataViewRowState.CurrentRows)
             ' The grid is read by row position, so the order of the current rows from Select must
-            ' match the grid's display order. If the grid is re-sorted, the wrong cells are
-            ' checked and painted.
+            ' match the grid's display order. Select uses the grid's current sort so both orders
+            ' agree.
             If currentFilter IsNot Nothing AndAlso currentFilter.Length > 0 Then
                 contaRow = 0
                 contaRowAdvertencias = 0
@@ -202,11 +202,11 @@ Partial Public Class BookEventHandlers
                                         If GetType(TabControl).Equals(CallByName(eBookForm, StringLookup.dc(1078660334), CallType.Get).SelectedTab.GetType()) Then
 
                                             For Each oControls In CType(CallByName(eBookForm, StringLookup.dc(1078660334), CallType.Get).SelectedTab, TabControl).TabPages
-                                                SetControlsEnabled(oControls, True)
+                                                SetControlsEnabled(oControls, False)
                                             Next
 
                                         ElseIf GetType(Panel).Equals(CallByName(eBookForm, StringLookup.dc(1078660334), CallType.Get).SelectedTab.GetType()) Then
-                                            SetControlsEnabled(CallByName(eBookForm, StringLookup.dc(1078660334), CallType.Get).SelectedTab, True)
+                                            SetControlsEnabled(CallByName(eBookForm, StringLookup.dc(1078660334), CallType.Get).SelectedTab, False)
                                         End If
                                     End If
                                 End If
@@ -311,7 +311,7 @@ Partial Public Class BookEventHandlers
 
                             ' The mail goes only when the stored document key differs from the PPD
                             ' key. The comparison ignores case.
-                            If String.Compare(CType(iClaveEFirma, String), CLAVE_DE_PAGO_PPD, True) <> 0 Then
+                            If String.Compare(Convert.ToString(iClaveEFirma), CLAVE_DE_PAGO_PPD, True) <> 0 Then
 
                                 If String.Compare(strEstatusFactura, ESTATUS_FACTURADA, True) = 0 Then
 
@@ -339,7 +339,7 @@ Partial Public Class BookEventHandlers
             End If
             Return True
         Catch ex As Exception
-            MessageBox.Show("Se ha producido un error al Enviar el correo de proyecto listo para facturar. {0}" & ex.Message)
+            MessageBox.Show(String.Format("Se ha producido un error al Enviar el correo de proyecto listo para facturar. {0}", ex.Message))
         End Try
         Return False
     End Function

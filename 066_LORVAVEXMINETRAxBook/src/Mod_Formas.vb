@@ -4,7 +4,7 @@
 ''' </summary>
 Public Module Mod_Formas
 
-    ' Service console controls that stay editable while a factory service is open (SetControlsEnabled)
+    ' Service console controls that are disabled while a factory service is open (SetControlsEnabled)
     Public Const FACTORY_SERVICE_COUNT As String = "ServiceCount"
     Public Const REF_CONSOLE_CONCEPTO As String = "CONCEPTO"
     Public Const REF_CONSOLE_IMPORTE As String = "IMPORTE"
