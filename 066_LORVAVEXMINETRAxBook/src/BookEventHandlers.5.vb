@@ -34,7 +34,7 @@ Partial Public Class BookEventHandlers
                             If iEvento > 0 AndAlso String.Compare(CStr(SqlHelper.ExecuteScalar(String.Format("select Estado from TB_Estados where IdEstado in ( select IdEstado from TB_Asistencias_Eventos Asistentes where Asistentes.IdEvento= {0})", iEvento), Global.LORVAVEX.EVRERA.[GLOBAL].CONFIG.SystemConnectionString)), "Procesado", True) <> 0 Then
                                 Dim dt As DataTable
                                 Dim dr As DataRow
-                                dt = SqlHelper.ExecuteDatatable("SELECT TB_Asistencias_Eventos.*, TB_Eventos.Nombre, TB_Eventos.Fecha,TB_Eventos.Horario, TB_Estados.Estado FROM TB_Asistencias_Eventos INNER JOIN  TB_Eventos ON TB_Asistencias_Eventos.IdEvento = TB_Eventos.IdEvento INNER JOIN TB_Estados ON TB_Asistencias_Eventos.IdEstado = TB_Estados.IdEstado", Global.LORVAVEX.EVRERA.[GLOBAL].CONFIG.EstuderConnectionString)
+                                dt = SqlHelper.ExecuteDatatable(String.Format("SELECT TB_Asistencias_Eventos.*, TB_Eventos.Nombre, TB_Eventos.Fecha,TB_Eventos.Horario, TB_Estados.Estado FROM TB_Asistencias_Eventos INNER JOIN  TB_Eventos ON TB_Asistencias_Eventos.IdEvento = TB_Eventos.IdEvento INNER JOIN TB_Estados ON TB_Asistencias_Eventos.IdEstado = TB_Estados.IdEstado WHERE TB_Asistencias_Eventos.IdEvento = {0}", iEvento), Global.LORVAVEX.EVRERA.[GLOBAL].CONFIG.EstuderConnectionString)
                                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                                     ' Only the first row is used. Its Correo, TipoCorreo,
                                     ' CuentaSalida and PasswordTemporal columns give the sending
@@ -107,6 +107,7 @@ Partial Public Class BookEventHandlers
                     End If
                 End If
             End With
+            Return True
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
