@@ -241,14 +241,14 @@ Partial Public Class BookEventHandlers
                             CoincideCondicion = (valorCampo = valorCondicion)
                         Case "<>"
                             CoincideCondicion = (valorCampo <> valorCondicion)
-                        Case ">=>"
-                            CoincideCondicion = (valorCampo > valorCondicion)
-                        Case "<="
-                            CoincideCondicion = (valorCampo < valorCondicion)
-                        Case ">"
+                        Case ">="
                             CoincideCondicion = (valorCampo >= valorCondicion)
-                        Case "<"
+                        Case "<="
                             CoincideCondicion = (valorCampo <= valorCondicion)
+                        Case ">"
+                            CoincideCondicion = (valorCampo > valorCondicion)
+                        Case "<"
+                            CoincideCondicion = (valorCampo < valorCondicion)
                         ' With an unknown operator, CoincideCondicion stays False, so nothing is
                         ' disabled.
                         Case Else
@@ -320,14 +320,14 @@ Partial Public Class BookEventHandlers
                             CoincideCondicion = (valorCampo = strValorCampo)
                         Case "<>"
                             CoincideCondicion = (valorCampo <> strValorCampo)
-                        Case ">=>"
-                            CoincideCondicion = (valorCampo > strValorCampo)
-                        Case "<="
-                            CoincideCondicion = (valorCampo < strValorCampo)
-                        Case ">"
+                        Case ">="
                             CoincideCondicion = (valorCampo >= strValorCampo)
-                        Case "<"
+                        Case "<="
                             CoincideCondicion = (valorCampo <= strValorCampo)
+                        Case ">"
+                            CoincideCondicion = (valorCampo > strValorCampo)
+                        Case "<"
+                            CoincideCondicion = (valorCampo < strValorCampo)
                         Case Else
                             MessageBox.Show("No se Definio la Condicion" & vbCrLf & _
                                             "Verifica el Campo de Condicion de la Propiedad Integrador ", _
