@@ -7,8 +7,8 @@ Imports LORVAVEX.EVRERA.[GLOBAL]
 Partial Public Class BookEventHandlers
 
     ''' <summary>
-    ''' Returns True to let the cancellation go on and False to stop it. Only an end not after the
-    ''' start, or an empty reason, gives False. Any other path, including a caught exception,
+    ''' Returns True to let the cancellation go on and False to stop it. An end not after the
+    ''' start, an empty reason, or a caught exception gives False. Any other path
     ''' returns True.
     ''' </summary>
     Public Shared Function EventosNetCancelarEvento(ByVal eBookForm As Object) As Boolean
@@ -91,9 +91,10 @@ Partial Public Class BookEventHandlers
                 End If
             End If
         Catch ex As Exception
-            ' An exception jumps here without touching bParar, so the caller still gets True and
-            ' the cancellation proceeds after the error message.
+            ' An exception jumps here and sets bParar to False, so the cancellation stops after
+            ' the error message.
             MessageBox.Show(String.Format(StringLookup.dc(1078665610), ex.Message), StringLookup.dc(1078668536), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            bParar = False
         End Try
 
         Return bParar
@@ -408,9 +409,9 @@ Partial Public Class BookEventHandlers
                 body &= String.Format(body_, StringLookup.dc(1078672062), FechaInicio.ToUpper())
                 body &= String.Format(body_, StringLookup.dc(1078672036), DesMotive.ToUpper())
                 body &= String.Format(body_, StringLookup.dc(1078671938), FechaF.ToUpper())
-                ' Monto must parse as a number in the current culture. An empty or non-numeric
-                ' amount throws, and the notice is not sent.
-                body &= String.Format(body_, StringLookup.dc(1078671971), CDbl(Monto).ToString(StringLookup.dc(1078671876)))
+                ' Monto is formatted when it parses as a number in the current culture. An empty or
+                ' non-numeric amount is shown as it is.
+                body &= String.Format(body_, StringLookup.dc(1078671971), If(IsNumeric(Monto), CDbl(Monto).ToString(StringLookup.dc(1078671876)), Monto))
                 ' All server settings come from the first config row, and a missing or null column
                 ' throws before sending. Recipients are passed before the subject, and the copies
                 ' are passed last.
