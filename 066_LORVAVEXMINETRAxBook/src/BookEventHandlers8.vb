@@ -117,17 +117,22 @@ Partial Public Class BookEventHandlers
             Dim length As Integer = 0
             For Each item As String In quoted
                 If item.Contains(StringLookup.dc(1078669801)) Then
-                    term = item.Substring(1)
+                    term = (term & " " & item.Replace(StringLookup.dc(1078669801), String.Empty)).Trim()
                     length = term.Length
-                    term = term.Substring(0, length - 1)
-                    table.Add(StringLookup.dc(1078661916), String.Format(StringLookup.dc(1078669721), term))
                 End If
             Next
+            If term <> String.Empty Then
+                table.Add(StringLookup.dc(1078661916), String.Format(StringLookup.dc(1078669721), term))
+            End If
+            Dim plainTerm As String = String.Empty
             For Each item As String In plain
                 If Not item.Contains(StringLookup.dc(1078669801)) AndAlso Not item.Contains(StringLookup.dc(1078669793)) AndAlso Not String.IsNullOrWhiteSpace(item) Then
-                    table.Add(StringLookup.dc(1078669711), String.Format(StringLookup.dc(1078669721), item))
+                    plainTerm = (plainTerm & " " & item).Trim()
                 End If
             Next
+            If plainTerm <> String.Empty Then
+                table.Add(StringLookup.dc(1078669711), String.Format(StringLookup.dc(1078669721), plainTerm))
+            End If
             For Each item As String In excluded
                 If item.Contains(StringLookup.dc(1078669793)) Then
                     term = item.Substring(1)
@@ -214,7 +219,7 @@ Partial Public Class BookEventHandlers
             Next
             text = text.Trim()
             For Each word As String In text.Split(New Char() {" "c})
-                If Not word.Contains(StringLookup.dc(1078669801)) AndAlso Not word.Contains(StringLookup.dc(1078669735)) AndAlso Not word.Contains(StringLookup.dc(1078669793)) Then
+                If Not word.Contains(StringLookup.dc(1078669801)) AndAlso Not word.Contains(StringLookup.dc(1078669735)) AndAlso Not word.Contains(StringLookup.dc(1078669793)) AndAlso word.Trim() <> String.Empty Then
                     words.Add(word.Trim())
                 End If
             Next
