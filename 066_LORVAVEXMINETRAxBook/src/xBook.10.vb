@@ -68,7 +68,7 @@ Partial Public Class xBook
                     '-------------------------------------------------------------------------- 
                     CodeFolderForSD = CallByName(CallByName(bookForm, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078658280)).ToString.Trim
 
-                    If CodeFolderForSD <> String.Empty AndAlso CodeFolderForSD <> String.Empty Then
+                    If CodeFolderForSD <> String.Empty AndAlso CodeFolderForSD <> StringLookup.dc(1078657395) Then
 
                         Dim GridRowCount As Integer = 0
 
