@@ -88,8 +88,8 @@ Partial Public Class xBook
 
     ''' <summary>
     ''' The weights 3,2,7,6,5,4,3,2 apply to digits 1 to 8, and digit 9 must equal 11 minus the sum
-    ''' mod 11. For 12345678 the sum is 138, 138 mod 11 is 6, so digit 9 must be 5. Remainders 0 and
-    ''' 1 give 11 and 10, which no single digit equals, so those numbers never pass.
+    ''' mod 11. For 12345678 the sum is 138, 138 mod 11 is 6, so digit 9 must be 5. Remainder
+    ''' 0 gives 11, which maps to 0; remainder 1 gives 10, which no single digit equals.
     ''' </summary>
     Private Shared Function IsValidNineDigitCheck(ByVal RG As String) As Boolean
         Try
@@ -105,6 +105,7 @@ Partial Public Class xBook
 
             Dim SOMATORIO_DAS_MULTIPLICACOES As Integer = (PESO_PRIMEIRO_DIGITO + PESO_SEGUNDO_DIGITO + PESO_TERCEIRO_DIGITO + PESO_QUARTO_DIGITO + PESO_QUINTO_DIGITO + PESO_SEXTO_DIGITO + PESO_SETIMO_DIGITO + PESO_OITAVO_DIGITO) Mod 11
             Dim NONO_DIGITO As Integer = 11 - SOMATORIO_DAS_MULTIPLICACOES
+            If NONO_DIGITO = 11 Then NONO_DIGITO = 0
 
             If OITAVO_DIGITO = NONO_DIGITO Then
                 Return True
@@ -120,8 +121,8 @@ Partial Public Class xBook
 
     ''' <summary>
     ''' The weights 4,3,2,7,6,5,4,3,2 apply to digits 1 to 9, and digit 10 must equal 11 minus the
-    ''' sum mod 11. For 123456789 the sum is 174, 174 mod 11 is 9, so digit 10 must be 2. Remainders
-    ''' 0 and 1 can never match.
+    ''' sum mod 11. For 123456789 the sum is 174, 174 mod 11 is 9, so digit 10 must be 2. Remainder
+    ''' 0 gives a check digit of 0; remainder 1 gives 10, which no single digit equals.
     ''' </summary>
     Private Shared Function IsValidTenDigitCheck(ByVal NUMERO As String) As Boolean
         Try
@@ -138,6 +139,7 @@ Partial Public Class xBook
 
             Dim SOMATORIO_DAS_MULTIPLICACOES As Integer = (PESO_PRIMEIRO_DIGITO + PESO_SEGUNDO_DIGITO + PESO_TERCEIRO_DIGITO + PESO_QUARTO_DIGITO + PESO_QUINTO_DIGITO + PESO_SEXTO_DIGITO + PESO_SETIMO_DIGITO + PESO_OITAVO_DIGITO + PESO_NONO_DIGITO) Mod 11
             Dim DIGITO_CALCULADO As Integer = 11 - SOMATORIO_DAS_MULTIPLICACOES
+            If DIGITO_CALCULADO = 11 Then DIGITO_CALCULADO = 0
 
             If DECIMO_DIGITO = DIGITO_CALCULADO Then
                 Return True
@@ -353,11 +355,12 @@ Partial Public Class xBook
 
             If CallByName(sender, StringLookup.dc(1078660334), CallType.Get) IsNot Nothing Then
                 valorInformado = CallByName(CallByName(sender, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078703369)).ToString.Trim
-                ' CDate runs before the emptiness test. A date field that cannot be parsed
-                ' therefore throws, and the Catch makes the result False.
-                dataInformada = CDate(CallByName(CallByName(sender, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078703209)).ToString.Trim)
+                ' CDate runs only on a non-empty date field. One that cannot be parsed throws,
+                ' and the Catch makes the result False.
+                Dim textoData As String = CallByName(CallByName(sender, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078703209)).ToString.Trim
+                If textoData <> String.Empty Then dataInformada = CDate(textoData)
 
-                If valorInformado <> String.Empty And Not String.IsNullOrEmpty(CStr(dataInformada)) Then
+                If valorInformado <> String.Empty And Not String.IsNullOrEmpty(textoData) Then
                     limiteInicial = CInt(CallByName(CallByName(sender, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078703124)).ToString.Trim)
                     limiteFinal = CInt(CallByName(CallByName(sender, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078703111)).ToString.Trim)
                     dataInicial = CDate(CallByName(CallByName(sender, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078703158)).ToString.Trim)
