@@ -68,7 +68,20 @@ Partial Public Class xBook
                 Dim numeroCedula As String = Book.ActiveSheet.GetObject("txtIDAsegurado").ToString().Trim()
                 Dim objConsultaCiudadano As New WSConsultaCiudadano.ConsultaCiudadanoClient
                 Dim objCiudadano As New WSConsultaCiudadano.ciudadano
-                objCiudadano = objConsultaCiudadano.BusquedaPorNui("a", "a", "a", "22956", numeroCedula)
+                Try
+                    objCiudadano = objConsultaCiudadano.BusquedaPorNui("a", "a", "a", "22956", numeroCedula)
+                Finally
+                    If objConsultaCiudadano.State = System.ServiceModel.CommunicationState.Faulted Then
+                        objConsultaCiudadano.Abort()
+                    Else
+                        objConsultaCiudadano.Close()
+                    End If
+                End Try
+                ' The error code is checked before any form field is written.
+                If objCiudadano.CodigoError <> "000" Then
+                    MessageBox.Show("No existe registro en el servcio web", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    Return False
+                End If
                 Book.ActiveSheet.PutObject("txtNombres", objCiudadano.Nombre)
                 Book.ActiveSheet.PutObject("txtNacimiento", objCiudadano.FechaNacimiento)
                 ' Any Sexo other than "H", including empty, is shown as "Femenino".
@@ -81,14 +94,9 @@ Partial Public Class xBook
                 Book.ActiveSheet.PutObject("txtLugarNacimiento", objCiudadano.LugarNacimiento)
                 Book.ActiveSheet.PutObject("txtEstadoCivil", objCiudadano.EstadoCivil)
                 Book.ActiveSheet.PutObject("txtABTOcupacion", objCiudadano.Profesion)
-                ' The form fields are written before the error code is checked, so on any code
-                ' other than "000" they already hold whatever the service returned.
-                If objCiudadano.CodigoError <> "000" Then
-                    MessageBox.Show("No existe registro en el servcio web", String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
-                End If
 
             End If
-            ' True is returned even when the registry has no record; only an exception ends
+            ' False is returned when the registry has no record; an exception ends
             ' with the Boolean default, False.
             Return True
         Catch ex As Exception

@@ -17,7 +17,7 @@ Public Class RegistryServiceTests
         "<Nombre>PEREZ ANA</Nombre><NumeroCasa>N24</NumeroCasa><Profesion>MEDICO</Profesion><Sexo>M</Sexo>" &
         "</return></r:BusquedaPorNuiResponse></s:Body></s:Envelope>"
 
-    ''' <summary>A citizen found by the service fills the sheet's fields; one the service does not know is reported.</summary>
+    ''' <summary>A citizen found by the service fills the sheet's fields; one the service does not know is reported and refused.</summary>
     <Fact>
     Public Sub CitizenFoundFillsTheSheet()
         Dim Requests As New List(Of String)
@@ -48,7 +48,7 @@ Public Class RegistryServiceTests
 
             Using Closer As New DialogCloser()
                 Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Patient}, Nothing, "1078674785"))
-                Assert.True(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Unknown}, Nothing, "1078674785"))
+                Assert.False(xBook.Validacion_Avanzada_(New PatientBook With {.ActiveSheet = Unknown}, Nothing, "1078674785"))
                 Service.Join()
 
                 Assert.Contains(">1712345678</NUI>", Requests(0))
