@@ -49,6 +49,11 @@ Partial Public Class xBook
         CLS_Encabezado = New BusinessLayer.CLS_Book_Document(New BusinessLayer.CLS_Book().GetBook(StringLookup.dc(1078658196))) 'GET lOCAL cLASS
         CLS_Encabezado.SetNumDocto(1) 'SET NUMBER OF RECORD
 
+        If CallByName(record, StringLookup.dc(1078660334), CallType.Get) Is Nothing Then
+            MessageBox.Show(String.Format(StringLookup.dc(1078706300), StringLookup.dc(1078699481)))
+            Return False
+        End If
+
         DocType = CallByName(CallByName(record, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078657470)).ToString().Trim
         If (DocType = String.Empty Or DocType = StringLookup.dc(1078657395)) Then
             MessageBox.Show(StringLookup.dc(1078698490), String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -292,6 +297,10 @@ Partial Public Class xBook
 
                             TotQtyTransOut = AmountTransOutGrill - AmountProp
                             If LineItemLimitQty > TotQtyTransOut Then
+                                If TotQtyTransOut <= 0 Then
+                                    MsgBox(StringLookup.dc(1078710243), MsgBoxStyle.OkOnly, Nothing)
+                                    Return False
+                                End If
                                 MsgBox(String.Format(StringLookup.dc(1078710223), TotQtyTransOut.ToString()), MsgBoxStyle.OkOnly, Nothing)
                                 myGrid.CurrentRow.Cells(StringLookup.dc(1078657307)).Value = TotQtyTransOut
                             End If
@@ -352,6 +361,10 @@ Partial Public Class xBook
 
                             AmountTotal = AmountGrid - AmountProp
                             If LineItemLimitQty > AmountTotal Then
+                                If AmountTotal <= 0 Then
+                                    MsgBox(StringLookup.dc(1078710243), MsgBoxStyle.OkOnly, Nothing)
+                                    Return False
+                                End If
                                 MsgBox(String.Format(StringLookup.dc(1078710223), AmountTotal.ToString()), MsgBoxStyle.OkOnly, Nothing)
                                 myGrid.CurrentRow.Cells(StringLookup.dc(1078657307)).Value = AmountTotal
                             End If
