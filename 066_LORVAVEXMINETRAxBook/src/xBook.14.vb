@@ -187,10 +187,13 @@ Partial Public Class xBook
 
         ' The value is read from the sender by late binding. Empty or reserved values end the
         ' check with True, so the row is accepted.
-        Dim cuentaCorriente As String = CallByName(CallByName(sender, StringLookup.dc(1078660334), CallType.Get), StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078657470)).ToString.Trim
-        If cuentaCorriente = String.Empty Or cuentaCorriente = StringLookup.dc(1078657395) Then
-            MessageBox.Show(StringLookup.dc(1078698490), String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return True
+        Dim senderValor As Object = CallByName(sender, StringLookup.dc(1078660334), CallType.Get)
+        If senderValor IsNot Nothing Then
+            Dim cuentaCorriente As String = CallByName(senderValor, StringLookup.dc(1078657502), CallType.Get, StringLookup.dc(1078657470)).ToString.Trim
+            If cuentaCorriente = String.Empty Or cuentaCorriente = StringLookup.dc(1078657395) Then
+                MessageBox.Show(StringLookup.dc(1078698490), String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return True
+            End If
         End If
 
         Try
