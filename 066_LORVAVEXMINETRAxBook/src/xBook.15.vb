@@ -184,7 +184,7 @@ Partial Public Class xBook
             End If
         End If
 
-        Return False
+        Return True
     End Function
 
     Private Shared Function CanOverrideLimit(ByVal ClientForm As Object) As Boolean
