@@ -23,8 +23,8 @@ Partial Public Class xBook
 
             ' Nothing is recalculated until both of these current-row cells are non-blank and not
             ' DBNull.
-            If view.CurrentRow.Cells(StringLookup.dc(1078657307)).ToString.Trim <> String.Empty AndAlso Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657307)).Value) AndAlso
-               view.CurrentRow.Cells(StringLookup.dc(1078657314)).ToString.Trim <> String.Empty AndAlso Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657314)).Value) Then
+            If Convert.ToString(view.CurrentRow.Cells(StringLookup.dc(1078657307)).Value).Trim <> String.Empty AndAlso Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657307)).Value) AndAlso
+               Convert.ToString(view.CurrentRow.Cells(StringLookup.dc(1078657314)).Value).Trim <> String.Empty AndAlso Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657314)).Value) Then
 
                 ' This validation runs before the unit is read. A False result stops the edit.
                 If Not Inventarios_ValidaUnidadSalida(row, dgv) Then
@@ -63,9 +63,9 @@ Partial Public Class xBook
 
                 ' This check also requires the unit value cell, since both operands of the base
                 ' product must exist.
-                If view.CurrentRow.Cells(StringLookup.dc(1078657307)).ToString.Trim <> String.Empty AndAlso view.CurrentRow.Cells(StringLookup.dc(1078657960)).ToString.Trim <> String.Empty AndAlso
+                If Convert.ToString(view.CurrentRow.Cells(StringLookup.dc(1078657307)).Value).Trim <> String.Empty AndAlso Convert.ToString(view.CurrentRow.Cells(StringLookup.dc(1078657960)).Value).Trim <> String.Empty AndAlso
                    Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657307)).Value) AndAlso Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657960)).Value) AndAlso
-                   view.CurrentRow.Cells(StringLookup.dc(1078657314)).ToString.Trim <> String.Empty AndAlso Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657314)).Value) Then
+                   Convert.ToString(view.CurrentRow.Cells(StringLookup.dc(1078657314)).Value).Trim <> String.Empty AndAlso Not IsDBNull(view.CurrentRow.Cells(StringLookup.dc(1078657314)).Value) Then
 
                     If Not ValidateOutputStock(row, dgv) Then
                         Return False
