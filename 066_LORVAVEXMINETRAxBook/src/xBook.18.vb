@@ -79,6 +79,8 @@ Partial Public Class xBook
                     blnResult = False
                 End If
 
+            Else
+                blnResult = True
             End If
 
         End If
@@ -111,13 +113,13 @@ Partial Public Class xBook
 
             If intDoctoIdFrm = objDocumento.dtEnc.Rows(0)(StringLookup.GetString(1078658222)) Or intDoctoIdFrm = intDoctoIdEnc Then
 
-                intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713809), strNombreBDD, strSerie), CONFIG.SystemConnectionString))
+                intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713809), strNombreBDD, strSerie.Replace("'", "''")), CONFIG.SystemConnectionString))
 
                 If intCveDocumentoDB = 0 Then
                     blnResult = True
                 Else
                     ' Obtenemos la clave desde la base de datos
-                    intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713678), strNombreBDD, strSerie), CONFIG.SystemConnectionString))
+                    intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713678), strNombreBDD, strSerie.Replace("'", "''")), CONFIG.SystemConnectionString))
 
                     If CallByName(CallByName(CallByName(ClientForm, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get) <> String.Empty Then
                         intCveDocumentoFrm = Convert.ToInt32(CallByName(CallByName(CallByName(ClientForm, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get))
@@ -136,6 +138,7 @@ Partial Public Class xBook
 
         Catch ex As Exception
             MsgBox(String.Format(StringLookup.GetString(1078713528), ex.Message))
+            blnResult = False
 
         End Try
 
@@ -160,12 +163,12 @@ Partial Public Class xBook
                 strNombreBDD = dtDatos.Rows(0)("NOMBREBDD").ToString.Trim
             End If
 
-            intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713409), strNombreBDD, strClave), CONFIG.SystemConnectionString))
+            intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713409), strNombreBDD, strClave.Replace("'", "''")), CONFIG.SystemConnectionString))
 
             If intCveDocumentoDB = 0 Then
                 blnResult = True
             Else
-                intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713378), strNombreBDD, strClave), CONFIG.SystemConnectionString))
+                intCveDocumentoDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078713378), strNombreBDD, strClave.Replace("'", "''")), CONFIG.SystemConnectionString))
 
                 If CallByName(CallByName(CallByName(ClientForm, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get) <> String.Empty Then
                     intCveDocumentoFrm = Convert.ToInt32(CallByName(CallByName(CallByName(ClientForm, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get))
@@ -182,6 +185,7 @@ Partial Public Class xBook
 
         Catch ex As Exception
             MsgBox(String.Format(StringLookup.GetString(1078714200), ex.Message))
+            blnResult = False
 
         End Try
 
@@ -203,7 +207,7 @@ Partial Public Class xBook
                 strNombreBDD = dtDatos.Rows(0)("NOMBREBDD").ToString.Trim
             End If
 
-            If CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078714210), strNombreBDD, strClave), CONFIG.SystemConnectionString)) = 0 Then
+            If CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078714210), strNombreBDD, strClave.Replace("'", "''")), CONFIG.SystemConnectionString)) = 0 Then
                 blnResult = True
             Else
                 CallByName(ClientForm.ListaDeControles, StringLookup.GetString(1078657877), CallType.Method, StringLookup.GetString(1078662574), True)
@@ -274,13 +278,13 @@ Partial Public Class xBook
             strSerie = ClientForm.ListaDeControles.Item("txtSerie").ToString.Trim
 
             ' Comprobamos si la serie ya se encuentra registrada en la base de datos
-            intCveDocumentoDDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078710773), strNombreBDD, strSerie), CONFIG.SystemConnectionString))
+            intCveDocumentoDDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078710773), strNombreBDD, strSerie.Replace("'", "''")), CONFIG.SystemConnectionString))
 
             If intCveDocumentoDDB = 0 Then
                 blnResult = True
             Else
                 ' Obtenemos la clave desde la base de datos
-                intCveDocumentoDDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078710698), strNombreBDD, strSerie), CONFIG.SystemConnectionString))
+                intCveDocumentoDDB = CInt(SqlHelper.ExecuteScalar(String.Format(StringLookup.GetString(1078710698), strNombreBDD, strSerie.Replace("'", "''")), CONFIG.SystemConnectionString))
 
                 If CallByName(CallByName(CallByName(ClientForm, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get) <> String.Empty Then
                     lngCveDocumento = Convert.ToInt32(CallByName(CallByName(CallByName(ClientForm, StringLookup.GetString(1078658059), CallType.Get), StringLookup.GetString(1078658107), CallType.Get), StringLookup.GetString(1078657253), CallType.Get))
@@ -298,6 +302,7 @@ Partial Public Class xBook
 
         Catch ex As Exception
             MsgBox(String.Format("Ocurrio un error validando el ID de cliente del documento. Error: {0}", ex.Message))
+            blnResult = False
 
         End Try
 
@@ -325,7 +330,7 @@ Partial Public Class xBook
                 Dim strCantidad As String = CStr(dgvGrid.CurrentRow.Cells(StringLookup.GetString(1078657307)).Value)
 
                 strClave = ClientForm.ListaDeControles.Item(StringLookup.GetString(1078710416)).ToString.Trim
-                dtDatos = SqlHelper.ExecuteDatatable(String.Format(StringLookup.GetString(1078710460), strClave, strCodigo, strCantidad), CONFIG.SystemConnectionString)
+                dtDatos = SqlHelper.ExecuteDatatable(String.Format(StringLookup.GetString(1078710460), strClave.Replace("'", "''"), strCodigo.Replace("'", "''"), If(strCantidad, String.Empty).Replace("'", "''")), CONFIG.SystemConnectionString)
 
                 Dim drFila As DataRow
 
@@ -337,7 +342,7 @@ Partial Public Class xBook
                     Return True
                 End If
 
-                dtDatos = SqlHelper.ExecuteDatatable(String.Format(StringLookup.GetString(1078711126), strClave, strCodigo), CONFIG.SystemConnectionString)
+                dtDatos = SqlHelper.ExecuteDatatable(String.Format(StringLookup.GetString(1078711126), strClave.Replace("'", "''"), strCodigo.Replace("'", "''")), CONFIG.SystemConnectionString)
 
                 If dtDatos IsNot Nothing AndAlso dtDatos.Rows.Count > 0 Then
                     strLista = String.Empty
