@@ -26,11 +26,11 @@ Partial Public Class xBook
                 ' Empty text or a lone "-" means no number, so nothing is checked.
                 If (xKode = String.Empty Or xKode.Trim = "-") Then Return True          '--Cek terlebih dahulu keadaan syntax
 
-                If (xKode.Substring(0, 2).ToUpper = "@*") Then Return True      '-- penanganan untuk jenis nomor yang berawalan @*
+                If (xKode.ToUpper.StartsWith("@*", StringComparison.Ordinal)) Then Return True      '-- penanganan untuk jenis nomor yang berawalan @*
 
-                ' Text shorter than five characters makes Substring throw, and the catch below
-                ' then accepts it without any of the database checks.
-                If (xKode.Substring(0, 5).ToUpper = "= UK=") Then Return True      '-- penanganan untuk jenis nomor yang berawalan = UK=
+                ' Text shorter than a prefix simply does not match it and goes on to the
+                ' database checks.
+                If (xKode.ToUpper.StartsWith("= UK=", StringComparison.Ordinal)) Then Return True      '-- penanganan untuk jenis nomor yang berawalan = UK=
             Catch
                 Return True
             End Try
@@ -104,7 +104,7 @@ Partial Public Class xBook
             xDGV.CurrentRow.Cells("JENIS").Value = String.Empty                                 '--Jenis minor berpola angka dan 
             xDGV.CurrentRow.Cells("KODE").Value = 0                                      '--Kode minor berpola angka
 
-            If IsNumeric(xTrim) Then                                        '--Jika Nomor Detail berpola angka maka
+            If IsNumeric(xTrim) OrElse xTrim = String.Empty Then                                        '--Jika Nomor Detail berpola angka maka
                 xDGV.CurrentRow.Cells("KODE").Value = xTrim                               '--Nomor Detail Minor  diambil Spasi yang tidak diperlukan
             Else
                 ' "B45" gives JENIS "B" and KODE "45"; a purely numeric "45" leaves JENIS empty.
@@ -225,10 +225,12 @@ Partial Public Class xBook
                             If IsNothing(xYG) Then
                                 xDGV.CurrentRow.Cells("FLAG").Value = String.Empty                          '--Jika xYG adalah Nothing, maka kosongkan Narasi
                             ElseIf xYG.Count = 1 Then                                                         '--Jika Narasi sebelumnya tidak ada, isi dengan Narasi yang telah ditentukan
+                                If Not xYG(0).Trim.StartsWith(xDGV.CurrentRow.Cells("NOMOR").Value.ToString.Trim + " ", StringComparison.Ordinal) Then
                                 xDGV.CurrentRow.Cells("FLAG").Value = _
                                     IIf(xDGV.CurrentRow.Cells("NOMOR").Value.ToString.Trim <> String.Empty, _
                                         xDGV.CurrentRow.Cells("NOMOR").Value.ToString.Trim + " ", String.Empty) & _
                         xYG(0).Trim      '--Ambil Narasi lama dan tambahkan Narasi yang telah ditentukan
+                                End If
                             Else
                                 xDGV.CurrentRow.Cells("FLAG").Value = _
                                     IIf(xDGV.CurrentRow.Cells("NOMOR").Value.ToString.Trim <> String.Empty, _
