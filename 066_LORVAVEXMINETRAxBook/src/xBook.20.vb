@@ -157,7 +157,7 @@ Partial Public Class xBook
                 ' rounding. For example, 1.234 becomes 1.24, and 1.005 becomes 1.015 and then
                 ' 1.02. A null field reads as 0 and becomes 0.01. An empty or non-numeric text
                 ' throws and is reported by the catch.
-                Dim decIndiceProductividad As Decimal = Decimal.Round(Convert.ToDecimal(CallByName(CallByName(control, StringLookup.dc(1078664996), CallType.Get), StringLookup.dc(1078660789), CallType.Get)) + Convert.ToDecimal(".01"), 2)
+                Dim decIndiceProductividad As Decimal = Decimal.Round(Convert.ToDecimal(CallByName(CallByName(control, StringLookup.dc(1078664996), CallType.Get), StringLookup.dc(1078660789), CallType.Get)) + 0.01D, 2)
                 ' Written back as text in the current culture's number format, which is the
                 ' same format Convert.ToDecimal reads with.
                 CallByName(CallByName(control, StringLookup.dc(1078664996), CallType.Get), StringLookup.dc(1078660789), CallType.Let, decIndiceProductividad.ToString)
