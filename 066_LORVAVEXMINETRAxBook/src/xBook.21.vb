@@ -49,7 +49,7 @@ Partial Public Class xBook
                     ' literals.
                     sb.AppendFormat(" Registro = '{0}' AND cve_procoportunet = '{1}' ", Replace(totalEvento, "'", "''"), Replace(nombreEvento, "'", "''"))
                     Dim IDENTIFICADOR As String = SqlHelper.ExecuteScalar(sb.ToString, CONFIG.SystemConnectionString)
-                    gridView.CurrentRow.Cells("Tidentificador").Value = IDENTIFICADOR.ToString
+                    gridView.CurrentRow.Cells("Tidentificador").Value = If(IDENTIFICADOR, String.Empty)
                 End If
 
             End If
