@@ -240,7 +240,7 @@ Partial Public Class xBook
                 End If
                 vIdentificador = vGrid.CurrentRow.Cells(StringLookup.dc(1078594276)).Value.ToString.Trim
                 DATA_PRECIO = Nothing
-                DATA_PRECIO = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(StringLookup.dc(1078594197) & vIdentificador.Replace("'", "''"), LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                DATA_PRECIO = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(StringLookup.dc(1078594197) & "'" & vIdentificador.Replace("'", "''") & "'", LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
                 If Not DATA_PRECIO Is Nothing Then
                     If DATA_PRECIO.Rows.Count > 0 Then
                         ' A currency matching no case leaves vImporte at 0.0, and the row is
