@@ -56,7 +56,7 @@ Partial Public Class xBook
 
                 If String.IsNullOrEmpty(_MASTERFIELDNAME) And Not String.IsNullOrEmpty(_SQLTEXT) Then
                     _DT = Nothing
-                    _DT = SqlHelper.ExecuteDatatable(Str_SelEvento & _SQLTEXT & Str_EndEvento, CONFIG.SystemConnectionString)
+                    _DT = SqlHelper.ExecuteDatatable(Str_SelEvento & _SQLTEXT.Replace("'", "''") & Str_EndEvento, CONFIG.SystemConnectionString)
                     If (Not _DT Is Nothing) AndAlso (_DT.Rows.Count > 0) Then
                         _MASTERFIELDVALUE = String.Empty
                         _MASTERFIELDVALUE = _DT.Rows(0).Item(CN_MASTERFIELDNAME).ToString.Trim
@@ -102,7 +102,8 @@ Partial Public Class xBook
 
             If Not _MTELA.BindingSource.Current Is Nothing Then
                 _DTNASC = _MTELA.BindingSource.Current.Item(CN_DTNASC)
-                _IDADE = CInt(Fix(DateDiff(INTERVALO_MES, _DTNASC, Now) / 12))
+                _IDADE = Date.Today.Year - _DTNASC.Year
+                If _DTNASC.Date.AddYears(_IDADE) > Date.Today Then _IDADE -= 1
                 _MTELA.BindingSource.Current.SetValue(CN_IDADE, _IDADE)
             End If
         Catch ex As Exception
