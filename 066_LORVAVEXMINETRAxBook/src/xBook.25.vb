@@ -20,6 +20,7 @@ Partial Public Class xBook
                     oColumn.Columns.AssignValue("Value", sFieldValue)
                 End If
             End If
+            Return True
         Catch ex As Exception
             MessageBox.Show($"No se pudo Asignar los Valores a la Clase Base.{vbCrLf}{ex.Message}")
         End Try
@@ -60,7 +61,7 @@ Partial Public Class xBook
     Private Shared Function ValidatePattern(ByVal oColumn As Object) As Boolean
         Try
             If oColumn IsNot Nothing AndAlso oColumn.Properties IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(oColumn.Properties.Column) Then
-                Dim sFormat As String = oColumn.Properties.Column.Text
+                Dim sFormat As String = oColumn.Properties.Column
                 Dim sFieldValue As String = oColumn.Value.Data.Text
                 ' A blank entry is not checked and passes.
                 If Not String.IsNullOrWhiteSpace(sFieldValue) Then
