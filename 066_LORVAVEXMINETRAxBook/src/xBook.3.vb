@@ -7,8 +7,8 @@ Partial Public Class xBook
     ''' to the routine as they are.
     ''' </summary>
     Public Shared Function Funcion_Avanzada_(ByVal Book As Object, ByVal sender As Object, ByVal Funcion As String) As Boolean
-        ' Starting at True means a name that matches no case returns True, and so do the last two
-        ' routines, whose results are never kept.
+        ' Starting at True means a name that matches no case returns True, and so does
+        ' ApplyTokenFilters, whose result is never kept.
         Dim bCorrecto As Boolean : bCorrecto = True
 
         ' Reassigned on every call, so each routine reads the current global configuration.
@@ -52,9 +52,9 @@ Partial Public Class xBook
             Case LookupString(1078686686) : bCorrecto = SyncSelectionFlags(Book, sender)
             Case LookupString(1078686718) : bCorrecto = CalculateAmount(Book, sender)
             Case LookupString(1078686615) : bCorrecto = CopyRecordFields(Book, sender)
-            ' The result is discarded here and in the next case, so both always report success.
+            ' The result is discarded here, so this case always reports success.
             Case LookupString(1078686635) : ApplyTokenFilters(Book, sender)
-            Case LookupString(1078686535) : ValidatePattern(sender)
+            Case LookupString(1078686535) : bCorrecto = ValidatePattern(sender)
         End Select
         Return bCorrecto
     End Function
