@@ -70,6 +70,7 @@ Partial Public Class xBook
                                         Try
                                             FecInicial = (CType(CallByName(oCtrl, StringLookup.dc(1078695531), CallType.Get), DateTimePicker)).Value.ToString(StringLookup.dc(1078695444))
                                         Catch
+                                            Throw
                                         End Try
 
                                     Else
@@ -77,6 +78,7 @@ Partial Public Class xBook
                                             Try
                                                 sMonRef = CStr(CallByName(CallByName(CallByName(oCtrl, StringLookup.dc(1078664996), CallType.Get), StringLookup.dc(1078660789), CallType.Get), StringLookup.dc(1078660776), CallType.Get))
                                             Catch
+                                                Throw
                                             End Try
                                         Else
                                             If objCtrl = sdr(StringLookup.dc(1078695471)).ToString.Trim.ToUpper Then
@@ -84,12 +86,14 @@ Partial Public Class xBook
                                                     FecFinal = (DateAdd(DateInterval.Second, 1, CType(CallByName(oCtrl, StringLookup.dc(1078700505), CallType.Get), DateTimePicker).Value)).ToString(StringLookup.dc(1078700482))
                                                     Dim oCt As Control = oCtrl
                                                 Catch
+                                                    Throw
                                                 End Try
                                             Else
                                                 If objCtrl = sdr(StringLookup.dc(1078700533)).ToString.Trim.ToUpper Then
                                                     Try
                                                         sTipCam = (CType(CallByName(oCtrl, StringLookup.dc(1078700505), CallType.Get), DateTimePicker)).Value.ToString(StringLookup.dc(1078700482))
                                                     Catch
+                                                        Throw
                                                     End Try
                                                 End If
                                             End If
