@@ -27,7 +27,7 @@ Partial Public Class xBook
                    '' Verificando si ya tiene los datos de libro.
                    ''
                    Dim dtBook As DataTable = Nothing
-                   dtBook = SqlHelper.ExecuteDatatable(String.Concat(StringLookup.dc(1078701520) & StringLookup.dc(1078701548) & searchText & StringLookup.dc(1078701007), StringLookup.dc(1078701453)), CONFIG.SystemConnectionString)
+                   dtBook = SqlHelper.ExecuteDatatable(String.Concat(StringLookup.dc(1078701520) & StringLookup.dc(1078701548) & searchText.Replace("'", "''") & StringLookup.dc(1078701007), StringLookup.dc(1078701453)), CONFIG.SystemConnectionString)
                    If Not dtBook Is Nothing Then
                        If dtBook.Rows.Count > 0 Then
                            businessObject = String.Empty
@@ -47,7 +47,7 @@ Partial Public Class xBook
                    '' Si no esta precargado, confirmando si existen registros en la tabla de libros.
                    ''
                    Dim dtMaestra As DataTable = Nothing
-                   dtMaestra = SqlHelper.ExecuteDatatable(String.Concat(StringLookup.dc(1078701223) & StringLookup.dc(1078701548) & searchText & StringLookup.dc(1078701007), StringLookup.dc(1078701453)), CONFIG.SystemConnectionString)
+                   dtMaestra = SqlHelper.ExecuteDatatable(String.Concat(StringLookup.dc(1078701223) & StringLookup.dc(1078701548) & searchText.Replace("'", "''") & StringLookup.dc(1078701007), StringLookup.dc(1078701453)), CONFIG.SystemConnectionString)
                    If Not dtMaestra Is Nothing Then
                        If dtMaestra.Rows.Count > 0 Then
                            Dim empresaId As Integer = 0
@@ -80,7 +80,7 @@ Partial Public Class xBook
                End If
                Return True
            Catch ex As Exception
-               MessageBox.Show(String.Format(StringLookup.dc(1078701978) & ex.Message))
+               MessageBox.Show(StringLookup.dc(1078701978) & ex.Message)
            End Try
        End Function
 
@@ -112,7 +112,7 @@ Partial Public Class xBook
                    If objBook Is Nothing OrElse String.IsNullOrEmpty(objBook.HeaderTableName) Then Throw New Exception(StringLookup.dc(1078701914))
 
                    Dim dtMaestra As DataTable = Nothing
-                   dtMaestra = SqlHelper.ExecuteDatatable(String.Concat(String.Concat(StringLookup.dc(1078701925) & objBook.HeaderTableName, StringLookup.dc(1078701548), searchText, StringLookup.dc(1078701007)), StringLookup.dc(1078701453)), CONFIG.SystemConnectionString)
+                   dtMaestra = SqlHelper.ExecuteDatatable(String.Concat(String.Concat(StringLookup.dc(1078701925) & objBook.HeaderTableName, StringLookup.dc(1078701548), searchText.Replace("'", "''"), StringLookup.dc(1078701007)), StringLookup.dc(1078701453)), CONFIG.SystemConnectionString)
                    If Not dtMaestra Is Nothing Then
                        If dtMaestra.Rows.Count > 0 Then
                            Dim empresaId As Integer = 0
@@ -177,7 +177,7 @@ Partial Public Class xBook
                    query = String.Empty
                    dt = Nothing
                    query = StringLookup.dc(1078701869)
-                   query = query & StringLookup.dc(1078701770) & searchText & StringLookup.dc(1078701804) & option1Msg & StringLookup.dc(1078701712) & option2Msg & StringLookup.dc(1078701056)
+                   query = query & StringLookup.dc(1078701770) & searchText.Replace("'", "''") & StringLookup.dc(1078701804) & option1Msg.Replace("'", "''") & StringLookup.dc(1078701712) & option2Msg.Replace("'", "''") & StringLookup.dc(1078701056)
                    query &= StringLookup.dc(1078701755)
                    dt = SqlHelper.ExecuteDatatable(query, CONFIG.SystemConnectionString)
                    If Not dt Is Nothing Then
