@@ -79,7 +79,7 @@ Partial Public Class xBook
                         If (dt IsNot Nothing) AndAlso (dt.Rows.Count > 0) Then
                             If dt.Rows(0).Item(StringLookup.GetString(1078657652)).ToString.Trim <> String.Empty Then CampoContable = dt.Rows(0).Item(StringLookup.GetString(1078657652)).ToString.Trim
                         End If
-                        BDA = String.Format(StringLookup.GetString(1078698185) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                        BDA = String.Format(StringLookup.GetString(1078698185) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                         Num_DctoCtb = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
                         dgv.CurrentRow.Cells(StringLookup.GetString(1078698216)).Value = Num_DctoCtb
                     End If
@@ -90,18 +90,18 @@ Partial Public Class xBook
                         If (dt IsNot Nothing) AndAlso (dt.Rows.Count > 0) Then
                             If dt.Rows(0).Item(StringLookup.GetString(1078657652)).ToString.Trim <> String.Empty Then CampoContable = dt.Rows(0).Item(StringLookup.GetString(1078657652)).ToString.Trim
                         End If
-                        BDA = String.Format(StringLookup.GetString(1078698185) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                        BDA = String.Format(StringLookup.GetString(1078698185) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                         Num_DctoCtb = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
                         dgv.CurrentRow.Cells(StringLookup.GetString(1078698216)).Value = Num_DctoCtb
 
                         ' Obtiene el valor anterior
-                        BDA = String.Format(StringLookup.GetString(1078698134) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                        BDA = String.Format(StringLookup.GetString(1078698134) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                         GET_VAL_ANT = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
 
                         dgv.CurrentRow.Cells(StringLookup.GetString(1078657594)).Value = GET_VAL_ANT
 
                         ' Obtiene el valor siguiente
-                        BDA = String.Format(StringLookup.GetString(1078698160) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                        BDA = String.Format(StringLookup.GetString(1078698160) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                         GET_VAL_SIG = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
 
                         dgv.CurrentRow.Cells(StringLookup.GetString(1078658527)).Value = GET_VAL_SIG
@@ -119,13 +119,13 @@ Partial Public Class xBook
                             If dt.Rows(0).Item(StringLookup.GetString(1078657652)).ToString.Trim <> String.Empty Then CampoContable = dt.Rows(0).Item(StringLookup.GetString(1078657652)).ToString.Trim
                         End If
 
-                        BDA = String.Format(StringLookup.GetString(1078698185) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                        BDA = String.Format(StringLookup.GetString(1078698185) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                         Num_DctoCtb = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
                         dgv.CurrentRow.Cells(StringLookup.GetString(1078698216)).Value = Num_DctoCtb
 
                         'Obtenemos la descripcion de la cuenta
                         Dim DTS1 As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
-                        DTS1 = New CLS_BookDataset(StringLookup.GetString(1078698003), StringLookup.GetString(1078698042) & Num_Cta & StringLookup.GetString(1078698018) & strValorDebito & StringLookup.GetString(1078698948))
+                        DTS1 = New CLS_BookDataset(StringLookup.GetString(1078698003), StringLookup.GetString(1078698042) & Num_Cta.Replace("'", "''") & StringLookup.GetString(1078698018) & strValorDebito & StringLookup.GetString(1078698948))
                         If (DTS1 Is Nothing) OrElse (DTS1.HeaderTable.Rows.Count <= 0) Then ' Error in Dataset
                         Else ' Datset Load Ok!
                             dgv.CurrentRow.Cells(StringLookup.GetString(1078657960)).Value = DTS1.HeaderTable.Rows(0).Item(StringLookup.GetString(1078699004))
@@ -133,7 +133,7 @@ Partial Public Class xBook
                         Dim LoadType As Integer = If(String.IsNullOrWhiteSpace(CallByName(CallByName(argdg, StringLookup.GetString(1078660741), CallType.Get), StringLookup.GetString(1078660789), CallType.Get)), 0, CInt(CallByName(CallByName(argdg, StringLookup.GetString(1078660741), CallType.Get), StringLookup.GetString(1078660789), CallType.Get)))
                         ' Load Balance
                         If LoadType = 0 Then ' Get Partial
-                            BDA = String.Format(StringLookup.GetString(1078698134) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                            BDA = String.Format(StringLookup.GetString(1078698134) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                             GET_VAL_ANT = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
                         Else ' Get All
                             Dim strFiltCta As String = CallByName(argdg, StringLookup.GetString(1078698985), CallType.Get).ToString
@@ -143,7 +143,7 @@ Partial Public Class xBook
                             If (dt IsNot Nothing) AndAlso (dt.Rows.Count > 0) AndAlso (dt.Rows(0).Item(StringLookup.GetString(1078698800)).ToString.Trim <> String.Empty) Then
                                 Tabla_Documento = dt.Rows(0).Item(StringLookup.GetString(1078698800)).ToString.Trim
                                 Dim ValorCelda As String = dgv.CurrentRow.Cells(StringLookup.GetString(1078698786)).Value.ToString
-                                BDA = String.Format(StringLookup.GetString(1078698710), Tabla_Documento, LoadType, ValorCelda)
+                                BDA = String.Format(StringLookup.GetString(1078698710), Tabla_Documento, LoadType, ValorCelda.Replace("'", "''"))
                                 dtLibro = SqlHelper.ExecuteDatatable(BDA, CONFIG.SystemConnectionString)
                                 If (dtLibro IsNot Nothing) AndAlso (dtLibro.Rows.Count > 0) Then
                                     Dim CtaLibro As String = dtLibro.Rows(0).Item(StringLookup.GetString(1078674666)).ToString.Trim
@@ -151,7 +151,7 @@ Partial Public Class xBook
                                         GET_VAL_ANT = CDbl(dtLibro.Rows(0).Item(StringLookup.GetString(1078698686)).ToString.Trim)
                                     End If
                                 Else
-                                    BDA = String.Format(StringLookup.GetString(1078698134) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                                    BDA = String.Format(StringLookup.GetString(1078698134) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                                     GET_VAL_ANT = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
                                 End If
                             End If
@@ -159,7 +159,7 @@ Partial Public Class xBook
 
                         dgv.CurrentRow.Cells(StringLookup.GetString(1078657594)).Value = GET_VAL_ANT
                         ' Obtiene el valor siguiente
-                        BDA = String.Format(StringLookup.GetString(1078698160) & CampoContable & StringLookup.GetString(1078657638), Num_Cta)
+                        BDA = String.Format(StringLookup.GetString(1078698160) & CampoContable & StringLookup.GetString(1078657638), Num_Cta.Replace("'", "''"))
                         GET_VAL_SIG = SqlHelper.ExecuteScalar(BDA, CONFIG.SystemConnectionString)
                         dgv.CurrentRow.Cells(StringLookup.GetString(1078658527)).Value = GET_VAL_SIG
 
@@ -175,6 +175,7 @@ Partial Public Class xBook
                             If (R.Index <> dgv.CurrentRow.Index) AndAlso (Not IsDBNull(R.Cells(StringLookup.GetString(1078657314)).Value)) AndAlso (R.Cells(StringLookup.GetString(1078657314)).Value = Num_Cta) Then
 
                                 If String.Compare(DTS.HeaderTable.Rows(0).Item(StringLookup.GetString(1078698448)), bookdoc.dtEnc.Rows(0).Item(StringLookup.GetString(1078658422)), True) = 0 AndAlso DocCampoContDebito <> StringLookup.GetString(1078657395) Then
+                                    WriteDocumentTotals(argdg, argdgv)
                                     Return True
                                 End If
 
