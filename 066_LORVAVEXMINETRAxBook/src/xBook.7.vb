@@ -160,7 +160,7 @@ Partial Public Class xBook
             Dim ll_Qt_Previsto As Double = 0
             Dim ll_qt_total_detalhe As Double = 0
 
-            If (dgvDetails.CurrentRow.Cells(StringLookup.GetString(1078657307)).ToString.Trim <> String.Empty) AndAlso (dgvDetails.CurrentRow.Cells(StringLookup.GetString(1078657960)).ToString.Trim <> String.Empty) Then
+            If (Convert.ToString(dgvDetails.CurrentRow.Cells(StringLookup.GetString(1078657307)).Value).Trim <> String.Empty) AndAlso (Convert.ToString(dgvDetails.CurrentRow.Cells(StringLookup.GetString(1078657960)).Value).Trim <> String.Empty) Then
                 If (Not IsDBNull(dgvDetails.CurrentRow.Cells(StringLookup.GetString(1078657307)).Value)) AndAlso (Not IsDBNull(dgvDetails.CurrentRow.Cells(StringLookup.GetString(1078657960)).Value)) Then
                     ' This runs before any cell or form field is written, so a rejection
                     ' leaves the grid and form untouched.
