@@ -78,7 +78,7 @@ Partial Public Class xBook
                         eBook2.SetNumDocto(intNumdoc)
                         If Not eBook2.dtEnc Is Nothing AndAlso eBook2.dtEnc.Rows.Count > 0 Then
 
-                            If eBook2.dtEnc.Rows(0)("BookRevisorRegister") <> strAutorizador Then
+                            If eBook2.dtEnc.Rows(0)("BookRevisorRegister").ToString().Trim() = strAutorizador Then
                                 MsgBox("El Usuario que elaboró el Libro no puede revisar el mismo." & eBook2.dtEnc.Rows(0)("BookRevisorRegister"))
                                 Return False
                             End If
@@ -122,7 +122,7 @@ Partial Public Class xBook
             eBook.SetNumDocto(1)
 
 
-            If eBook.dtEnc IsNot Nothing AndAlso eBook.dtEnc.Rows.Count > 0 AndAlso eBook.dtEnc.Rows(0)("Revision") Then
+            If eBook.dtEnc IsNot Nothing AndAlso eBook.dtEnc.Rows.Count > 0 AndAlso eBook.dtEnc.Rows(0)("Revision").ToString() = strAutorizador Then
 
                 If Not String.IsNullOrEmpty(objData.CurrentRow.Cells("Material_Service_SAP").Value) AndAlso Not objData.CurrentRow.Cells("Material_Service_SAP").Value.ToString().Trim() = String.Empty AndAlso Not String.IsNullOrEmpty(objData.CurrentRow.Cells("ID").Value) AndAlso Not objData.CurrentRow.Cells("ID").Value.ToString.Trim = String.Empty Then
 
@@ -222,7 +222,7 @@ Partial Public Class xBook
                         If dtLimits IsNot Nothing AndAlso dtLimits.Rows.Count > 0 Then
                             Try
                                 dblMin = 0
-                                dblMax = 0
+                                dblMax = Double.MaxValue
                                 rowLimits = dtLimits.Rows(0)
                                 dblValue = CDbl(objData.CurrentRow.Cells("Total").Value)
 
@@ -254,6 +254,7 @@ Partial Public Class xBook
                                 End If
                             Catch ex As Exception
                                 MsgBox(StringLookup.GetString(1078704790) & ex.Message)
+                                Return False
                             End Try
                         End If
                     End If
