@@ -36,7 +36,7 @@ Public Class CLS_ExecutableArguments
 
     ''' <summary>
     ''' Only arguments starting with "/" are read. Their text is split on "&amp;", and an item
-    ''' matches when it contains DesiredArgument (case-sensitive) and an "=". Null, empty or
+    ''' matches when its name before the first "=" equals DesiredArgument (case-sensitive). Null, empty or
     ''' unmatched input returns String.Empty.
     ''' </summary>
     Public Shared Function ArgumentRequest(ByVal CommandLine As ObjectModel.ReadOnlyCollection(Of String), ByVal DesiredArgument As String) As String
@@ -49,7 +49,7 @@ Public Class CLS_ExecutableArguments
                 Dim Arguments As String() = Argument.Substring(1).Split("&")
                 If Arguments Is Nothing OrElse Arguments.Count <= 0 Then Continue For
                 For Each Item As String In Arguments
-                    If InStr(Item, DesiredArgument, CompareMethod.Binary) > 0 AndAlso InStr(Item, "=", CompareMethod.Binary) > 0 Then
+                    If InStr(Item, "=", CompareMethod.Binary) > 0 AndAlso String.Equals(Item.Substring(0, InStr(Item, "=", CompareMethod.Binary) - 1).Trim(), DesiredArgument, StringComparison.Ordinal) Then
                         Dim ArgumentPosition As Integer = InStr(Item, "=", CompareMethod.Binary)
                         ' InStr is 1-based, so this starts just after "=". For "USR=u1", InStr
                         ' gives 4 and Substring(4) gives "u1".
