@@ -24,7 +24,7 @@ Namespace BusinessLayer
 
         ''' <summary>
         ''' Looks for a command-line entry starting with "?" that holds name=value pairs joined by
-        ''' "&amp;". Returns the value of the first pair containing DesiredArgument, or "" when none
+        ''' "&amp;". Returns the value of the first pair named DesiredArgument, or "" when none
         ''' matches.
         ''' </summary>
         Public Shared Function ArgumentRequest(CommandLine As ReadOnlyCollection(Of String), DesiredArgument As String) As String
@@ -37,9 +37,7 @@ Namespace BusinessLayer
                         Dim args As String() = line.Substring(1).Split("&"c)
                         If Not args Is Nothing AndAlso args.Count > 0 Then
                             For Each arg In args
-                                ' The name may appear anywhere in the pair, not only before the
-                                ' "=".
-                                If InStr(arg, DesiredArgument) > 0 AndAlso InStr(arg, "=") > 0 Then
+                                If InStr(arg, "=") > 0 AndAlso String.Equals(arg.Substring(0, InStr(arg, "=") - 1).Trim(), DesiredArgument, StringComparison.Ordinal) Then
                                     ' InStr is 1-based, so idx also serves as the 0-based start
                                     ' just past "=". For example, "USR=ana" gives 4, and
                                     ' Substring(4) returns "ana".
