@@ -34,7 +34,7 @@ Public Class CLS_ServerZeroClient
 
     Public ReadOnly Property Connecting As Boolean
         Get
-            Return _Connecting
+            Return oClient.Connecting
         End Get
     End Property
 
