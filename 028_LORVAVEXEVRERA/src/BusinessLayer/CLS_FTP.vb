@@ -43,6 +43,28 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>
+        ''' Returns False only when the server says the file is unavailable; any other error is thrown.
+        ''' </summary>
+        Private Shared Function FileExistOnServer(ByVal FtpFilePath As String, ByVal UName As String, ByVal PWD As String) As Boolean
+            Dim reqFTP As FtpWebRequest = CType(WebRequest.Create(New Uri(FtpFilePath)), FtpWebRequest)
+            reqFTP.Credentials = New NetworkCredential(UName, PWD)
+            reqFTP.Method = WebRequestMethods.Ftp.GetDateTimestamp
+            reqFTP.UsePassive = False
+            Try
+                Dim response As FtpWebResponse = CType(reqFTP.GetResponse(), FtpWebResponse)
+                response.Close()
+                Return True
+            Catch ex As WebException
+                Dim ftpResponse As FtpWebResponse = TryCast(ex.Response, FtpWebResponse)
+                If ftpResponse IsNot Nothing AndAlso ftpResponse.StatusCode = FtpStatusCode.ActionNotTakenFileUnavailable Then
+                    ftpResponse.Close()
+                    Return False
+                End If
+                Throw
+            End Try
+        End Function
+
+        ''' <summary>
         ''' Any error from the listing request returns False. Errors while building the request,
         ''' such as a malformed URI, are rethrown instead.
         ''' </summary>
@@ -113,21 +135,21 @@ Namespace BusinessLayer
         ''' Never overwrites a remote file. If the name is taken, a counter is inserted before the
         ''' extension until a free name is found, and that name is returned. With report.csv and
         ''' report1.csv present, it uploads report2.csv. FTPPath is concatenated as is, so it must
-        ''' end with "/". FileName must contain ".".
+        ''' end with "/".
         ''' </summary>
         Public Shared Function UploadFileUsingFTP(ByVal FTPPath As String, ByVal FileName As String, ByVal CompleteLocalPath As String, Optional ByVal UName As String = "", Optional ByVal PWD As String = "") As String
             Dim TargetFileName As String = Nothing
             Try
                 Dim fileInfo As New FileInfo(CompleteLocalPath)
-                ' The extension starts at the first dot, so "a.b.csv" keeps ".b.csv" and a clash
-                ' becomes "a1.b.csv".
-                Dim ext As String = FileName.Substring(FileName.IndexOf("."))
-                FileName = FileName.Remove(FileName.IndexOf("."))
-                If FileExist(FTPPath & FileName & ext, UName, PWD) Then
+                ' The extension starts at the last dot, so "a.b.csv" keeps ".csv" and a clash
+                ' becomes "a.b1.csv". A name without a dot has an empty extension.
+                Dim ext As String = If(FileName.LastIndexOf(".") >= 0, FileName.Substring(FileName.LastIndexOf(".")), "")
+                FileName = FileName.Remove(FileName.Length - ext.Length)
+                If FileExistOnServer(FTPPath & FileName & ext, UName, PWD) Then
                     Dim i As Integer = 1
                     Dim tmp As String = String.Format("{0}{1}", FileName, i)
                     ' Each probe is a separate request to the server.
-                    While FileExist(FTPPath & tmp & ext, UName, PWD)
+                    While FileExistOnServer(FTPPath & tmp & ext, UName, PWD)
                         i = i + 1
                         tmp = String.Format("{0}{1}", FileName, i)
                     End While
