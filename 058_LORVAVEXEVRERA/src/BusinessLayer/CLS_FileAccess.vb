@@ -190,8 +190,8 @@ Public Class CLS_FileAccess
                 End If
                 Dim FileTo As String = Combine(TargetDirectory, FileObject.Name)
                 ' Without this check, a file moved onto its own path would be deleted by the next
-                ' line before Move. The comparison is case-sensitive.
-                If String.Compare(FilePath, FileTo) <> 0 Then
+                ' line before Move. The comparison uses full paths and ignores case.
+                If String.Compare(GetFullPath(FilePath), GetFullPath(FileTo), StringComparison.OrdinalIgnoreCase) <> 0 Then
                     ' An existing file at the destination is deleted first, because File.Move does
                     ' not overwrite.
                     If File.Exists(FileTo) Then File.Delete(FileTo)
@@ -222,7 +222,7 @@ Public Class CLS_FileAccess
                 End If
                 ' TargetName replaces the source file name at the destination.
                 Dim FileTo As String = Combine(TargetDirectory, TargetName)
-                If String.Compare(FilePath, FileTo) <> 0 Then
+                If String.Compare(GetFullPath(FilePath), GetFullPath(FileTo), StringComparison.OrdinalIgnoreCase) <> 0 Then
                     If File.Exists(FileTo) Then File.Delete(FileTo)
                     File.Move(FilePath, FileTo)
                 End If
