@@ -171,8 +171,8 @@ Namespace BusinessLayer
                     End If
                     Dim destFile As String = IO.Path.Combine(TargetDirectory, info.Name)
                     ' Without this check, a source already in the target folder would be deleted
-                    ' as the "existing destination". The comparison is by exact text.
-                    If String.Compare(FilePath, destFile) <> 0 Then
+                    ' as the "existing destination". The comparison uses full paths and ignores case.
+                    If String.Compare(IO.Path.GetFullPath(FilePath), IO.Path.GetFullPath(destFile), StringComparison.OrdinalIgnoreCase) <> 0 Then
                         ' File.Move does not overwrite, so a file with the same name is removed
                         ' first.
                         If IO.File.Exists(destFile) Then IO.File.Delete(destFile)
@@ -200,7 +200,7 @@ Namespace BusinessLayer
                         IO.Directory.CreateDirectory(TargetDirectory)
                     End If
                     Dim destFile As String = IO.Path.Combine(TargetDirectory, TargetName)
-                    If String.Compare(FilePath, destFile) <> 0 Then
+                    If String.Compare(IO.Path.GetFullPath(FilePath), IO.Path.GetFullPath(destFile), StringComparison.OrdinalIgnoreCase) <> 0 Then
                         If IO.File.Exists(destFile) Then IO.File.Delete(destFile)
                         IO.File.Move(FilePath, destFile)
                     End If
