@@ -125,7 +125,7 @@ Partial Public NotInheritable Class CfdListForm
                                 ' no errors.
                                 TryCast(Me._invoiceSelection.GetSelectedRow(i), DataRowView)(conCancelacionEnviada) = 1
                                 ' Lets the grid repaint between rows.
-                                Application.DoEvents()
+                                Me.Refresh()
                             End If
 
                         Catch sendEx As Exception
