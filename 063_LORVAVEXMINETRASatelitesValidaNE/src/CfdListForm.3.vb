@@ -361,7 +361,7 @@ Partial Public NotInheritable Class CfdListForm
                     End If
 
                     prgPagos.PerformStep()
-                    Application.DoEvents()
+                    Me.Refresh()
 
                 Next
 
