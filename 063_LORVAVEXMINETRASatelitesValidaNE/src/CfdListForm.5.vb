@@ -267,6 +267,7 @@ Partial Public NotInheritable Class CfdListForm
                 [Interface].LicenseServiceActive()
 
                 Dim digitalizadorClient = [Interface].GetProject(dConfig.IdGuardataProject)
+                If digitalizadorClient Is Nothing Then Return 0
                 Dim digitalizadorConString As String = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(digitalizadorClient.EbookServer, digitalizadorClient.EbookUser, digitalizadorClient.EbookPassword, digitalizadorClient.EbookDatabase)
 
                 Dim Interface2GuardataCore As New CLS_IoXMLBAL.CLS_Interface2GuardataCore()
