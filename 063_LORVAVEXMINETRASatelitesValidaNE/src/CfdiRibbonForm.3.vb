@@ -114,6 +114,7 @@ Partial Public NotInheritable Class CfdiRibbonForm
                     If projectInfo Is Nothing Then
                         projectInfo = licensing.GetProject(contabilidad.IdGuardataProject)
                     End If
+                    If projectInfo Is Nothing Then Return 0
 
                     Dim connModel = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(projectInfo.EbookServer, projectInfo.EbookUser, projectInfo.EbookPassword, projectInfo.EbookDatabase)
                     Dim boGuardata As Business.CLS_IoXMLBAL.CLS_Interface2GuardataCore = New Business.CLS_IoXMLBAL.CLS_Interface2GuardataCore
