@@ -252,9 +252,9 @@ Partial Public NotInheritable Class InvoiceRibbonForm
 
     Public Function SyncComprobante(IComprobace As CLS_ComprobanteInfo) As Integer
 
-        ' Both flags are reset on entry. A call that stops early (no config, project id 0, or
-        ' automatic sending off) leaves them False, and _isBusy becomes True only when the block
-        ' below finishes without an exception.
+        ' Both flags are reset on entry. A call that stops early (no config, project id 0,
+        ' automatic sending off, or no project found) leaves them False, and _isBusy becomes
+        ' True only when the block below finishes without an exception.
         _isCancellation = False
         _isBusy = False
 
@@ -271,6 +271,7 @@ Partial Public NotInheritable Class InvoiceRibbonForm
                     If guardataProject Is Nothing Then
                         guardataProject = _balLicense.GetProject(facturakConfig.IdGuardataProject)
                     End If
+                    If guardataProject Is Nothing Then Return 0
 
 
                     Dim _connectionStringGuardata As String = SqlHelper.BuildSQLConnectionString(guardataProject.EbookServer, guardataProject.EbookUser,
