@@ -32,6 +32,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
 
                 'Se reviza si se logró obtener la info del proyecto desde la Company
                 If ProjectInfo Is Nothing Then ProjectInfo = Srv.GetProject(GeneralConfigInfo.IdGuardataProject) 'Sino se obtiene o la info del proyecto pues se consulta al servidor
+                If ProjectInfo Is Nothing Then Return 0
 
                 'Se establece la cadena de conexión
                 Dim CnString As String = SqlHelper.BuildSQLConnectionString(ProjectInfo.EbookServer, ProjectInfo.EbookUser, ProjectInfo.EbookPassword, ProjectInfo.EbookDatabase)
