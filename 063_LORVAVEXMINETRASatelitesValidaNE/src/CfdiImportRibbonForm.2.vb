@@ -95,11 +95,10 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
                                 resultados = obInterface2GuardataInvoice.StartCancelacion(CStr(CType(_checkMarksSelection.GetSelectedRow(i), DataRowView)("XMLUUID")), strConnectionStringLocal, gvComprobantes, "", x)
                                 Dim objgMaestraBAL_Local As New Business.CLS_gMaestraBAL
                                 Dim objgMaestraInfo_Local As New CLS_gMaestraInfo
-                                ' The gMaestra record is marked invalid and cancelled before the
-                                ' StartCancelacion result is checked, so this update also happens
-                                ' when the archive reports a failure.
+                                ' The gMaestra record is marked invalid and cancelled only when
+                                ' StartCancelacion reported no failure.
                                 objgMaestraInfo_Local = objgMaestraBAL_Local.GetEntityObjectsByUUID(CStr(CType(_checkMarksSelection.GetSelectedRow(i), DataRowView)("XMLUUID")), strConnectionStringLocal)
-                                If objgMaestraInfo_Local IsNot Nothing Then
+                                If objgMaestraInfo_Local IsNot Nothing AndAlso (resultados Is Nothing OrElse resultados.Keys.Count = 0) Then
                                     If objgMaestraInfo_Local.ID > 0 Then
 
                                         objgMaestraInfo_Local.IsValid = False
