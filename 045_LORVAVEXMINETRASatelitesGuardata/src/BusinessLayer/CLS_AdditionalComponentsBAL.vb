@@ -2306,7 +2306,7 @@ Namespace BusinessLayer
                                 Dim lstProductSupplier As List(Of CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.CLS_ProductSupplier().FindBy(oProductSupplierFilter, Transaction)
 
                                 If lstProductSupplier Is Nothing OrElse lstProductSupplier.Count <= 0 Then
-                                    Dim foundRows() As DataRow = oNewProductSupplierTable.HeaderTable.Select("Clave = '" & Concepto.NoIdentificacion & "' ")
+                                    Dim foundRows() As DataRow = oNewProductSupplierTable.HeaderTable.Select("Clave = '" & LORVAVEX.EVRERA.Funciones.sqlEscape(Concepto.NoIdentificacion) & "' ")
 
                                     If foundRows Is Nothing OrElse foundRows.Count <= 0 Then
                                         Dim oNewproductSupplierRow As DataRow = oNewProductSupplierTable.HeaderTable.NewRow()
