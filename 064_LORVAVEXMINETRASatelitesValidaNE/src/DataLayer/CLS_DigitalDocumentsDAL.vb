@@ -363,7 +363,7 @@ Public Class CLS_DigitalDocumentsDAL
                         ' 3145728 is 3 × 1024 × 1024 bytes (3 MiB). The check runs after the whole
                         ' file is read but before any delete or save, so an oversized file leaves
                         ' the existing attachment untouched.
-                        If FileAttachObject.Length > 3145728 Then Throw New Exception("Tamaño de archivo mayor al permitido")
+                        If FileAttachObject.Length > 3145728 Then FileAttachObject.Close() : Throw New Exception("Tamaño de archivo mayor al permitido")
                         FileAttachInfo.FileName = LAFI.Name
                         FileAttachInfo.FileData = MMImage
                         FileAttachInfo.ContentType = LAFI.Extension
