@@ -2001,7 +2001,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 If lProducts IsNot Nothing AndAlso lProducts.Count > 0 Then
 
                                 Else
-                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + lConcepto.NoIdentificacion + "' ")
+                                    Dim lDuplicatedRows() As DataRow = productDs.HeaderTable.Select("Clave = '" + sqlEscape(lConcepto.NoIdentificacion) + "' ")
 
                                     If lDuplicatedRows IsNot Nothing AndAlso lDuplicatedRows.Count > 0 Then
                                         Continue For
