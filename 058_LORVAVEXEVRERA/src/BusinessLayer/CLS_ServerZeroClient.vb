@@ -20,7 +20,6 @@ Public Class CLS_ServerZeroClient
 
     Private oClient As New CLS_Client
     Private _ClientInfo As Client_Info
-    Private _Connecting As Boolean = oClient.Connecting
 
 #End Region ' Declarations
 
