@@ -162,7 +162,7 @@ Partial Public NotInheritable Class CfdiImportRibbonForm
                 If BLL.SetComprobanteVigente(comprobante) > 0 Then
                     comprobante = BLL.GetComprobante(comprobante.UUID, "2")
                     cancelado = comprobante.IsCancelled
-                    ' canceladoAnterior holds the state loaded before this run, so SyncInvoice runs
+                    ' canceladoAnterior holds the state loaded before the update, so SyncInvoice runs
                     ' only when the reloaded record's cancellation state changed.
                     If canceladoAnterior <> cancelado Then
                         SyncInvoice(comprobante)
