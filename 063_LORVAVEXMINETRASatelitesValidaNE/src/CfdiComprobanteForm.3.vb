@@ -226,7 +226,6 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                         'Obtener la compañia proveedor del comprobante
                         Dim clsSupplier As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL
                         Dim CorreosOperacion = TryCast(Me._gridSelection.GetSelectedRow(i), DataRowView)("CorreosUsuarios").ToString()
-                        Dim serie = TryCast(Me._gridSelection.GetSelectedRow(i), DataRowView)("Serie").ToString()
                         Dim folio = TryCast(Me._gridSelection.GetSelectedRow(i), DataRowView)("Folio").ToString()
                         Dim fechaCreacion = TryCast(Me._gridSelection.GetSelectedRow(i), DataRowView)("FechaCFDI").ToString()
 
