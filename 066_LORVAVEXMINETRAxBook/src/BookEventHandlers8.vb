@@ -114,11 +114,9 @@ Partial Public Class BookEventHandlers
         Try
             Dim table As New Hashtable()
             Dim term As String = String.Empty
-            Dim length As Integer = 0
             For Each item As String In quoted
                 If item.Contains(StringLookup.dc(1078669801)) Then
                     term = (term & " " & item.Replace(StringLookup.dc(1078669801), String.Empty)).Trim()
-                    length = term.Length
                 End If
             Next
             If term <> String.Empty Then
