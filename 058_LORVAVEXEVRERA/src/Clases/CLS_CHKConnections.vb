@@ -51,19 +51,12 @@ Public Class CLS_CHKConnections
     Public Sub CloseWithCommit()
         Try
             ' The commits are separate, not one distributed transaction. If a later commit throws,
-            ' the earlier ones are already permanent and the remaining commits are skipped; their
-            ' transactions end when the connections are closed in the Finally block.
+            ' the earlier ones are already permanent and the remaining commits are skipped. The
+            ' Finally block closes the connections, which ends any open transaction, and clears
+            ' SqlHelper.CHKConnections, whether or not an exception occurs.
             TransactionEbook.Commit()
             TransactionEstuder.Commit()
             TransactionPassword.Commit()
-            ConnectionEbook.Close()
-            ConnectionEbook.Dispose()
-            ConnectionEstuder.Close()
-            ConnectionEstuder.Dispose()
-            ConnectionPassword.Close()
-            ConnectionPassword.Dispose()
-            ' The Finally block clears SqlHelper.CHKConnections even when an exception occurs.
-            SqlHelper.CHKConnections = Nothing
         Catch ex As Exception
             Throw New Exception(String.Format("ERROR.CloseWithCommit : {0}", ex.Message))
         Finally
@@ -79,13 +72,6 @@ Public Class CLS_CHKConnections
             TransactionEbook.Rollback()
             TransactionEstuder.Rollback()
             TransactionPassword.Rollback()
-            ConnectionEbook.Close()
-            ConnectionEbook.Dispose()
-            ConnectionEstuder.Close()
-            ConnectionEstuder.Dispose()
-            ConnectionPassword.Close()
-            ConnectionPassword.Dispose()
-            SqlHelper.CHKConnections = Nothing
         Catch ex As Exception
             Throw New Exception(String.Format("ERROR.CloseWithRollBack : {0}", ex.Message))
         Finally
