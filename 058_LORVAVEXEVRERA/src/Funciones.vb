@@ -508,8 +508,8 @@ Public NotInheritable Class Funciones
                 j = j + NameSplit(i).Length
                 InitialSplit(i) = String.Empty
             Next
-            ' NumChars of zero or less means one letter per word, capped at the total number of
-            ' letters. A positive NumChars is capped at the total number of letters so the loop can finish.
+            ' NumChars of zero or less means one letter per word. Either way the count is capped at
+            ' the total number of letters so the loop can finish.
             If Not NumChars > 0 Then j = Math.Min(NameSplit.Length, j) Else If NumChars < j Then j = NumChars
             ReturnStr = String.Empty
             i = 0
