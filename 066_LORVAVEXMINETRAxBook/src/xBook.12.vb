@@ -96,8 +96,8 @@ Partial Public Class xBook
                 Book.ActiveSheet.PutObject("txtABTOcupacion", objCiudadano.Profesion)
 
             End If
-            ' False is returned when the registry has no record; an exception ends
-            ' with the Boolean default, False.
+            ' Reached when the registry knows the citizen (an unknown one returned False above);
+            ' an exception ends with the Boolean default, False.
             Return True
         Catch ex As Exception
             MsgBox("Error Validacion Cedula Registraduria " & ex.Message)
