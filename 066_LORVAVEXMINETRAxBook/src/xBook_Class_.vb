@@ -101,7 +101,7 @@ Partial Public Class xBook
                         Case "QUERCUS"
                            dtOrdenProyecto = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT PEDV__CLIE,NOMB_CLIE,PEDV__ALMA from DAV_PEDV WHERE PEDV__PEDV={0}", pedv__pedv), PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                            If dtOrdenProyecto IsNot Nothing AndAlso dtOrdenProyecto.Rows.Count > 0 Then
-                              Book.VARIABLE.asignar("PROY__PROY", dtOrdenProyecto.Rows(0).Item("PROY__PROY").ToString.Trim)
+                              Book.VARIABLE.asignar("PROY__PROY", dtOrdenProyecto.Rows(0).Item("PEDV__CLIE").ToString.Trim)
                               Book.VARIABLE.asignar("D__PROY", dtOrdenProyecto.Rows(0).Item("NOMB_CLIE").ToString.Trim)
                               Book.VARIABLE.asignar("ESTA__ESTA", dtOrdenProyecto.Rows(0).Item("PEDV__ALMA").ToString.Trim)
                            End If
@@ -109,21 +109,21 @@ Partial Public Class xBook
                            dtOrdenProyecto = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT PEDV__CLIE,NOMB_CLIE,FOPE__FOPE from VEN_PEDV WHERE PEDV__PEDV={0}", pedv__pedv), PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                            If dtOrdenProyecto IsNot Nothing AndAlso dtOrdenProyecto.Rows.Count > 0 Then
                               Book.VARIABLE.asignar("PROY__PROY", dtOrdenProyecto.Rows(0).Item("PEDV__CLIE").ToString.Trim)
-                              Book.VARIABLE.asignar("D__PROY", dtOrdenProyecto.Rows(0).Item("D__PROY").ToString.Trim)
+                              Book.VARIABLE.asignar("D__PROY", dtOrdenProyecto.Rows(0).Item("NOMB_CLIE").ToString.Trim)
                               Book.VARIABLE.asignar("ESTA__ESTA", dtOrdenProyecto.Rows(0).Item("FOPE__FOPE").ToString.Trim)
                            End If
                         Case "TURIN"
                            dtOrdenProyecto = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT PEDV__CLIE,NOMB__CLIE,PEDV__ALMA from DAV_PEDV WHERE PEDV__PEDV={0}", pedv__pedv), PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                            If dtOrdenProyecto IsNot Nothing AndAlso dtOrdenProyecto.Rows.Count > 0 Then
                               Book.VARIABLE.asignar("PROY__PROY", dtOrdenProyecto.Rows(0).Item("PEDV__CLIE").ToString.Trim)
-                              Book.VARIABLE.asignar("D__PROY", dtOrdenProyecto.Rows(0).Item("D__PROY").ToString.Trim)
-                              Book.VARIABLE.asignar("ESTA__ESTA", dtOrdenProyecto.Rows(0).Item("FOPE__FOPE").ToString.Trim)
+                              Book.VARIABLE.asignar("D__PROY", dtOrdenProyecto.Rows(0).Item("NOMB__CLIE").ToString.Trim)
+                              Book.VARIABLE.asignar("ESTA__ESTA", dtOrdenProyecto.Rows(0).Item("PEDV__ALMA").ToString.Trim)
                            End If
                         Case "INFER"
                            dtOrdenProyecto = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT PEDV__CLIE,NOMB__CLIE,FOPE__FOPE from IND_PEDV WHERE PEDV__PEDV={0}", pedv__pedv), PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                            If dtOrdenProyecto IsNot Nothing AndAlso dtOrdenProyecto.Rows.Count > 0 Then
                               Book.VARIABLE.asignar("PROY__PROY", dtOrdenProyecto.Rows(0).Item("PEDV__CLIE").ToString.Trim)
-                              Book.VARIABLE.asignar("D__PROY", dtOrdenProyecto.Rows(0).Item("D__PROY").ToString.Trim)
+                              Book.VARIABLE.asignar("D__PROY", dtOrdenProyecto.Rows(0).Item("NOMB__CLIE").ToString.Trim)
                               Book.VARIABLE.asignar("ESTA__ESTA", dtOrdenProyecto.Rows(0).Item("FOPE__FOPE").ToString.Trim)
                            End If
                      End Select
@@ -240,13 +240,16 @@ Partial Public Class xBook
                Dim N_Val__RRESv As String = String.Empty
                N_Val__RRESv = DT.Rows(0).Item("RRES__RRES").ToString.Trim
 
-               sender.CONTROL.valor = N_Val__RRESv
-
                ' Compare-and-set on the counter: it advances only if RCBO__RCBO still equals the
                ' value read earlier. If another caller has already moved it, the row is left
-               ' alone. Example: counter 57 gives this control 57 and the counter becomes 58.
-               PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE ADMTPROY SET RCBO__RCBO=CASE WHEN RCBO__RCBO=" + ComandaId + " THEN " + CStr(CDbl(N_Val__RRESv) + 1) + _
-                                                             " ELSE RCBO__RCBO END" + " WHERE ADMTPROY.PROY__PROY=1", PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+               ' alone and this control gets no number. Example: counter 57 gives this control 57
+               ' and the counter becomes 58.
+               If PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery("UPDATE ADMTPROY SET RCBO__RCBO=" + CStr(CDbl(N_Val__RRESv) + 1) + _
+                                                             " WHERE ADMTPROY.PROY__PROY=1 AND RCBO__RCBO=" + ComandaId, PROCNASA.GLOBAL.CONFIG.SystemConnectionString) > 0 Then
+                  sender.CONTROL.valor = N_Val__RRESv
+               Else
+                  MsgBox("No se ha podido encontrar el número de la siguiente solicitud.")
+               End If
 
             Else
                MsgBox("No se ha podido encontrar el número de la siguiente solicitud.")
