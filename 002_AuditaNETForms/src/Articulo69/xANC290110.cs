@@ -65,6 +65,10 @@ namespace AuditaNET.Forms.Articulo69
         /// <param name="e">ItemClickEventArgs</param>
         private void ExcelBarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
+            if (!bEnableEvents)
+            {
+                return;
+            }
             try
             {
                 // bEnableEvents works as a re-entrancy guard. Clicks during a background load, or
@@ -112,9 +116,10 @@ namespace AuditaNET.Forms.Articulo69
                             else
                             {
                                 MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + oSaveFileDialog.FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                                return;
                             }
-                            // This message is shown after the save or open error messages as well,
-                            // not only when the export works.
+                            // This message is shown after the open error message as well,
+                            // since the file was saved in that case.
                             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK);
                         }
                     }
