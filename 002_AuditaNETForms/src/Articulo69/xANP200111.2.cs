@@ -359,6 +359,10 @@ namespace AuditaNET.Forms.Articulo69
             }
             catch (Exception ex)
             {
+                if (this.splashScreenManager1.IsSplashFormVisible)
+                {
+                    this.splashScreenManager1.CloseWaitForm();
+                }
                 MessageBox.Show(ex.Message);
             }
             finally
@@ -434,10 +438,15 @@ namespace AuditaNET.Forms.Articulo69
                         // insert is paired with its delete.
                         qrCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, (decimal)gMaestraInfo.Total, (decimal)gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, info.SelloCFD, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
                     }
-                    CLS_Report OReport = new CLS_Report();
-                    OReport.PerformReport(reportObject.Id, paramsValue, 0);
-
-                    qrCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                    try
+                    {
+                        CLS_Report OReport = new CLS_Report();
+                        OReport.PerformReport(reportObject.Id, paramsValue, 0);
+                    }
+                    finally
+                    {
+                        qrCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                    }
 
                     //Actualiza Barra Progreso
                     ProgramMessageBarStaticItem.Caption = "";
@@ -578,15 +587,20 @@ namespace AuditaNET.Forms.Articulo69
 
                             // The report is disposed after each export to release Crystal's engine
                             // resources between rows.
-                            using (ReportDocument ReportSelect = CLS_Report.LoadRPT(rptFile, parameters))
+                            try
                             {
+                                using (ReportDocument ReportSelect = CLS_Report.LoadRPT(rptFile, parameters))
+                                {
 
-                                ReportSelect.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, outputPath);
+                                    ReportSelect.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, outputPath);
+                                }
                             }
-
-                            // This delete is skipped when the export throws, so the QR row with
-                            // key 99 for this ID remains.
-                            qrCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                            finally
+                            {
+                                // The QR row with key 99 for this ID is removed even when the
+                                // export throws.
+                                qrCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                            }
 
                             dr["Marcar"] = false;
                         }
@@ -613,6 +627,10 @@ namespace AuditaNET.Forms.Articulo69
             }
             catch (Exception ex)
             {
+                if (this.splashScreenManager1.IsSplashFormVisible)
+                {
+                    this.splashScreenManager1.CloseWaitForm();
+                }
                 MessageBox.Show(ex.Message + "\n" + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
             finally
