@@ -86,7 +86,7 @@ namespace AuditaNET.Forms.Articulo69
                 }
                 // The focused grid row is always given the editor's checked value, even when no
                 // supplier ID was recorded above.
-                RFCSgridView.GetFocusedDataRow()["Marcar"] = (bool)repositoryItemCheckEditMarcarIndividual.ValueChecked;
+                RFCSgridView.GetFocusedDataRow()["Marcar"] = ((DevExpress.XtraEditors.CheckEdit)sender).Checked;
             }
             catch { }
         }
@@ -279,6 +279,7 @@ namespace AuditaNET.Forms.Articulo69
                         formDigitalizador.Articulo = 1;
                     }
                     formDigitalizador.ShowDialog();
+                    formDigitalizador.Dispose();
                 }
                 else
                 {
