@@ -427,6 +427,7 @@ namespace AuditaNET.Forms.Articulo69
 						
 						string cliente = string.Empty;
 						bool ErrorDeConsulta = true;
+						Articulo69Bresponse = null;
 						// Each RFC gets up to five calls to the web service, with a five-second
 						// pause after each failure. The loop stops on the first call that does not
 						// throw.
@@ -543,6 +544,9 @@ namespace AuditaNET.Forms.Articulo69
 						dtFACTURAS.TableName = "Facturas";
 						this.dsVALIDATIONS.Tables.Add(dtFACTURAS);
 					} else {
+						if ((this.dsVALIDATIONS.Tables.Contains("RFCInternos"))) {
+							this.dsVALIDATIONS.Tables.Remove("RFCInternos");
+						}
 						dtRFCsInternos.TableName = "RFCInternos";
 						this.dsVALIDATIONS.Tables.Add(dtRFCsInternos);
 
