@@ -47,9 +47,9 @@ namespace AuditaNET.Forms.Articulo69
             try
             {
                 cLSCCompleta = new CLS_Articulo69B_BAL();
-                // StringSplitOptions.None keeps empty entries, so a trailing line break adds an
-                // empty ID that is still sent to the service.
-                aRFCs = textBoxListaEFC.Text.Split(new[] { "\r\n" }, StringSplitOptions.None);
+                // StringSplitOptions.RemoveEmptyEntries drops empty entries, so a trailing line
+                // break adds no empty ID.
+                aRFCs = textBoxListaEFC.Text.Split(new[] { "\r\n" }, StringSplitOptions.RemoveEmptyEntries);
                 myDalvatixService = new DalvatixService();
                 dtDatos = gridControl2.DataSource as DataTable;
                 if (dtDatos != null)
@@ -112,16 +112,15 @@ namespace AuditaNET.Forms.Articulo69
                                 drnuevo["FechaDOFdefinitivo"] = Convert.ToDateTime(ValidarFecha(myArticulo69.FechaDOFdefinitivo.ToString())).ToString("yyyy-MM-dd H:mm:ss");
                             if (!string.IsNullOrEmpty(myArticulo69.Fha_Cambio_SAT))
                             {
-                                // Here the text is parsed before the year check, so a value
-                                // Convert.ToDateTime cannot read throws and ends the whole run in
-                                // the outer catch.
-                                if (Convert.ToDateTime(myArticulo69.Fha_Cambio_SAT).Year > 2000)
+                                // ValidarFecha2 parses the text for the year check, as the list
+                                // path does.
+                                if (ValidarFecha2(myArticulo69.Fha_Cambio_SAT).Year > 2000)
                                     drnuevo["FechaListaSAT"] = Convert.ToDateTime(ValidarFecha(myArticulo69.Fha_Cambio_SAT.ToString())).ToString("yyyy-MM-dd H:mm:ss");
                             }
 
                             if (!string.IsNullOrEmpty(myArticulo69.Fha_Cambio_Doc))
                             {
-                                if (Convert.ToDateTime(myArticulo69.Fha_Cambio_Doc).Year > 2000)
+                                if (ValidarFecha2(myArticulo69.Fha_Cambio_Doc).Year > 2000)
                                     drnuevo["FechaActualizacionLista"] = Convert.ToDateTime(ValidarFecha(myArticulo69.Fha_Cambio_Doc.ToString())).ToString("yyyy-MM-dd H:mm:ss");
                             }
                             drnuevo["IsArticulo69"] = myArticulo69.IsArticulo69;
@@ -256,7 +255,7 @@ namespace AuditaNET.Forms.Articulo69
 
                 StringBuilder log = new StringBuilder();
                 log.AppendLine(string.Format("RFCEmpresa: {0}  FechayHora: {1}  Usuario: {2}  Excepcion: {3}   Metodo: WS,{4}   Parametros: RFCs|{5}",
-                _EmpresaInfo.Rfc.ToString(), DateTime.Now.Date, SystemInformation.UserName, ex.Message.ToString(),
+                _EmpresaInfo.Rfc.ToString(), DateTime.Now, SystemInformation.UserName, ex.Message.ToString(),
                 ex.TargetSite.Name.ToString(), parametros));
                 try
                 {
@@ -334,16 +333,16 @@ namespace AuditaNET.Forms.Articulo69
                         // with 1000, 1000 and then 500 IDs.
                         if (CantidadRegistroQuery == LimitRFCsQ)
                         {
-                            // contador grows by the number of entries the service returned for the
-                            // batch, not by the number of rows found.
+                            // contador grows by the number of flagged entries the service returned
+                            // for the batch, not by the number of rows found.
                             contador = contador + VerificaRFC69B(RFC_TMP, dt);
                             CantidadRegistroQuery = 0;
                             RFC_TMP = "";
                         }
                     }
                     // The counter is reset to 0 at each full batch, so it is always below the
-                    // limit here and this remainder call always runs.
-                    if (CantidadRegistroQuery < LimitRFCsQ)
+                    // limit here; the remainder call runs only when rows are left over.
+                    if (CantidadRegistroQuery > 0 && CantidadRegistroQuery < LimitRFCsQ)
                     {
                         contador = contador + VerificaRFC69B(RFC_TMP, dt);
                         CantidadRegistroQuery = 0;
@@ -422,20 +421,20 @@ namespace AuditaNET.Forms.Articulo69
                     MessageBox.Show("bbtnConsultar_ItemClick: " + ex.Message);
                 else
                 {
-                    // Automatic runs log the error and mail it with the current batch text. They
-                    // also set both flags, so whatever waits on VerificacionFinalizada stops and
-                    // treats the run as cancelled.
+                    // Automatic runs log the error and mail it with the current batch text.
                     SaveLog(@"ERROR", ex.Message);
                     SendMailError("Ocurrio un error durante la verificación: " + RFC_TMP + LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectName, ex.Message);
-                    CancelarVerificacion = true;
-                    VerificacionFinalizada = true;
                 }
+                // Both flags are set, so whatever waits on VerificacionFinalizada stops and treats
+                // the run as cancelled; the wait form closes and Consultar is turned back on.
+                CancelarVerificacion = true;
+                VerificacionFinalizada = true;
             }
         }
         /// <summary>
         /// Sends one comma-separated batch to the service and removes from the store every ID the
         /// service did not return. Returned entries are written to dtBOLETINADOS and inserted or
-        /// updated in the store. Returns how many entries came back.
+        /// updated in the store. Returns how many flagged entries were handled.
         /// </summary>
         private int VerificaRFC69B(string ListaRFC, DataTable dt)
         {
@@ -457,8 +456,7 @@ namespace AuditaNET.Forms.Articulo69
             string Mensaje2 = string.Empty;
             bool Falla = true;
             // Up to 5 attempts, 5 seconds apart, so a failing batch waits about 25 seconds in
-            // total. If every attempt throws, the result stays an empty array, and the loop below
-            // sends every ID of the batch to DeleteByRFC.
+            // total. If every attempt throws, the last error is raised to the caller.
             while (Falla && Reintentos > 0)
             {
                 try
@@ -473,6 +471,8 @@ namespace AuditaNET.Forms.Articulo69
                     Thread.Sleep(5000);
                 }
             }
+            if (Falla)
+                throw new Exception(Mensaje2);
 
 
             //eliminar RFCs fuera de lista negra
@@ -604,8 +604,8 @@ namespace AuditaNET.Forms.Articulo69
 
             Total_A_Verificar = TmpTotal_A_Verificar;
             Total_Encontrado = TmpTotal_Encontrado;
-            // The full length is returned even when cancellation stopped the loop early.
-            return myListaMyArticulo69.Length;
+            // The count of flagged entries handled is returned.
+            return contador;
         }
     }
 }
