@@ -136,9 +136,9 @@ namespace AuditaNET.Forms.Articulo69
                 }
 
                 // The finish block runs when the check has ended and either every item was counted
-                // (for example 40 of 40, with a total above zero) or the user cancelled. Without
-                // the total check, a run that had not started yet (0 of 0) would count as done.
-                if ((((Total_Encontrado == Total_A_Verificar) && Total_A_Verificar > 0) && VerificacionFinalizada) || CancelarVerificacion && VerificacionFinalizada)
+                // (for example 40 of 40, or 0 of 0 when there was nothing to check) or the user
+                // cancelled.
+                if (((Total_Encontrado == Total_A_Verificar) && VerificacionFinalizada) || CancelarVerificacion && VerificacionFinalizada)
                 {
                     if (splashScreenManager1.IsSplashFormVisible)
                     {

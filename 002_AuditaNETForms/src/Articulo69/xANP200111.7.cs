@@ -49,7 +49,10 @@ namespace AuditaNET.Forms.Articulo69
             var dtRFCsListos = new DataTable();
             Lista_RFCs = string.Empty;
 
-            gridControl1.DataSource = null;
+            gridControl1.Invoke(new Action(delegate
+            {
+                gridControl1.DataSource = null;
+            }));
             var response = new Articulo69response();
             var company = new CLS_gMaestraSAT_BAL();
                       
@@ -138,12 +141,14 @@ namespace AuditaNET.Forms.Articulo69
 
                     dtRFCsInternos = loVerificar.GetListaRFC2(xJustNew);
 
-                    // These two RFC values are left out of the result. The filtered copy replaces
-                    // the table only when at least one row is left, because CopyToDataTable throws
+                    // These two RFC values are left out of the result. When no row is left, an
+                    // empty copy with the same columns is used, because CopyToDataTable throws
                     // on an empty row set.
                     var rowRFCInternos = dtRFCsInternos.Select("RFC <> 'XAXX010101000' and RFC <> 'XEXX010101000'");
                     if (rowRFCInternos != null && rowRFCInternos.Length > 0)
                         dtRFCsInternos = rowRFCInternos.CopyToDataTable();
+                    else
+                        dtRFCsInternos = dtRFCsInternos.Clone();
 
                     FindExtraColumns(dtRFCsInternos);
                     // After the first run the old relation must be removed before its tables.
@@ -220,6 +225,11 @@ namespace AuditaNET.Forms.Articulo69
                         }
                     }
                 }
+                else
+                {
+                    bbtnConsultar.Enabled = true;
+                    VerificacionFinalizada = true;
+                }
             }
             catch (Exception ex)
             {
@@ -294,7 +304,7 @@ namespace AuditaNET.Forms.Articulo69
                                 dr["IsArticulo69"] = row["IsArticulo69"];
                                 dr["EstatusInvestigacion"] = row["EstatusInvestigacion"];
                                 dr["Message"] = row["Message"];
-                                dr["Persona"] = row["Message"];
+                                dr["Persona"] = row["Persona"];
                                 dr["FechaInicial"] = row["FechaInicial"];
                                 dr["FechaPublicacion"] = row["FechaPublicacion"];
                                 dr["Origen"] = row["Origen"];
@@ -600,9 +610,9 @@ namespace AuditaNET.Forms.Articulo69
                     {
                         dtBOLETINADOSIndividual.TableName = "RFCExternos";
                         dsVALIDATIONS.Tables.Add(dtBOLETINADOSIndividual);
-                        // On the first run, the invoices table is named "Facturas1" instead of
-                        // "Facturas".
-                        dtFACTURAS.TableName = "Facturas1";
+                        // On the first run, the invoices table is named "Facturas", as in later
+                        // runs.
+                        dtFACTURAS.TableName = "Facturas";
                         dsVALIDATIONS.Tables.Add(dtFACTURAS);
                         ValidarDatatable = true;
                     }
