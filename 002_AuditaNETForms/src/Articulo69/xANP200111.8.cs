@@ -195,8 +195,8 @@ namespace AuditaNET.Forms.Articulo69
         
         /// <summary>
         /// Runs off the UI thread, so every screen change is requested through CallBack events
-        /// rather than made directly. The exceptions are the bar item visibility settings near the
-        /// end.
+        /// rather than made directly. The bar item visibility settings near the end are applied
+        /// on the UI thread through Invoke.
         /// </summary>
         private void LoadFormOnThread(bool _ValidarDatatable, AutoStart _AutoVerify, DataTable _dtRFCsInternos, DataSet _dsVALIDATIONS,
             DataTable _dtBOLETINADOS, DataTable _dtFACTURAS, DataTable _dtEstatus)
@@ -292,11 +292,14 @@ namespace AuditaNET.Forms.Articulo69
 
                 // The XML/PDF view and download buttons are shown only when VerRelacion is Yes.
                 // The related-invoices button follows the opposite rule.
-                barLargeButtonItemVerXML.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
-                barLargeButtonItemDescargarXML.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
-                barLargeButtonItemVerPDF.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
-                barLargeButtonItemDescargarPDF.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
-                FacturasRelacionadasbarLargeButtonItem.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Always : DevExpress.XtraBars.BarItemVisibility.Never;
+                this.Invoke((System.Windows.Forms.MethodInvoker)delegate
+                {
+                    barLargeButtonItemVerXML.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
+                    barLargeButtonItemDescargarXML.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
+                    barLargeButtonItemVerPDF.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
+                    barLargeButtonItemDescargarPDF.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Never : DevExpress.XtraBars.BarItemVisibility.Always;
+                    FacturasRelacionadasbarLargeButtonItem.Visibility = VerRelacion != VerRelacionType.Yes ? DevExpress.XtraBars.BarItemVisibility.Always : DevExpress.XtraBars.BarItemVisibility.Never;
+                });
 
             }
             catch (Exception ex)
@@ -723,12 +726,14 @@ namespace AuditaNET.Forms.Articulo69
                         Directory.CreateDirectory(PathLog);
                     }
 
-                    StreamWriter sw = File.AppendText(RutaFileLog);
-                    sw.Write(string.Format("{0} - [{1}] - {2}: {3}", DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss"), TypeMessage, CONFIG.ProjectName, Description.Replace("\r\n", " ")));
-                    sw.WriteLine();
+                    using (StreamWriter sw = File.AppendText(RutaFileLog))
+                    {
+                        sw.Write(string.Format("{0} - [{1}] - {2}: {3}", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), TypeMessage, CONFIG.ProjectName, Description.Replace("\r\n", " ")));
+                        sw.WriteLine();
 
-                    sw.Flush();
-                    sw.Close();
+                        sw.Flush();
+                        sw.Close();
+                    }
                 }
             }
             catch (Exception)
@@ -802,10 +807,12 @@ namespace AuditaNET.Forms.Articulo69
             try
             {
                 provider = new System.Globalization.CultureInfo("es-MX");
-                // Spanish "a.m." markers are replaced with "AM" before parsing. "p.m." is not
-                // touched.
+                // Spanish "a.m." and "p.m." markers are replaced with "AM" and "PM" before
+                // parsing.
                 iDate = iDate.Replace("a.m.", "AM");
                 iDate = iDate.Replace("a. m.", "AM");
+                iDate = iDate.Replace("p.m.", "PM");
+                iDate = iDate.Replace("p. m.", "PM");
 
                 vFecha = DateTime.Parse(iDate, provider);
                 return string.Format("{0}/{1}/{2} ",
@@ -842,6 +849,8 @@ namespace AuditaNET.Forms.Articulo69
             {
                 iDate = iDate.Replace("a.m.", "AM");
                 iDate = iDate.Replace("a. m.", "AM");
+                iDate = iDate.Replace("p.m.", "PM");
+                iDate = iDate.Replace("p. m.", "PM");
                 return DateTime.Parse(iDate, provider);
             }
             catch
