@@ -67,7 +67,7 @@ namespace AuditaNET.Forms.Articulo69
                 if (!Todos)
                     this.RFCSgridView.ActiveFilter.Add(this.RFCSgridView.Columns["Marcar"], new ColumnFilterInfo("Marcar = 'True'"));
                 else
-                    this.RFCSgridView.ActiveFilter.Add(this.RFCSgridView.Columns["Marcar"], new ColumnFilterInfo("Marcar = 'False'"));
+                    this.RFCSgridView.ActiveFilter.Remove(this.RFCSgridView.Columns["Marcar"]);
 
                 // Grouping and the two date columns exist only while the preview is shown. They
                 // are undone after ShowPrintPreview returns, so the on-screen grid keeps its
@@ -433,6 +433,7 @@ namespace AuditaNET.Forms.Articulo69
             // value is overwritten with the textbox text even when the dialog is cancelled.
             // Callers should check the returned DialogResult.
             value = textBox.Text;
+            form.Dispose();
 
             return dialogResult;
         }
@@ -481,8 +482,9 @@ namespace AuditaNET.Forms.Articulo69
                 XtraDialog.Show(new ResultControl(HistorialEstatus.GetHistorialEmpresas(RFCs)), "Resultados",
                     MessageBoxButtons.OK);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
             }
             
         }
