@@ -146,6 +146,8 @@ namespace AuditaNET.Forms.Articulo69
                     }
 
                     bbtnConsultar.Enabled = true;
+                    // Cancelar stays on while the check runs and is turned off when it ends.
+                    barLargeButtonItemCancelar.Enabled = false;
 
                     if (xtraTabControl1.SelectedTabPage == xtraTabPage1)
                     {

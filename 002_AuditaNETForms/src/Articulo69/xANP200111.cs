@@ -358,15 +358,17 @@ namespace AuditaNET.Forms.Articulo69
                 timer1.Enabled = true;
                 timer1.Start();
 
-                // This delegate runs on hilo1, not on the UI thread, but it reads SelectedTabPage
-                // and textBoxListaEFC.Text. It also shows message boxes and toggles bar buttons.
-                // Any new UI access added here runs on the same worker thread.
+                // This delegate runs on hilo1, not on the UI thread. The selected tab and the ID
+                // list are read here on the UI thread, and message boxes and bar buttons are
+                // posted back to the UI thread with BeginInvoke.
+                bool esTabGeneral = xtraTabControl1.SelectedTabPage == this.xtraTabPage1;
+                string listaEFC = textBoxListaEFC.Text;
                 EjecurarVerificacion = delegate
                 {
                     // The selected tab decides the mode. The first tab checks every supplier in
                     // the loaded list, and the other tab checks only the IDs typed into
                     // textBoxListaEFC.
-                    if (xtraTabControl1.SelectedTabPage == this.xtraTabPage1)
+                    if (esTabGeneral)
                     {
                         if (CurrentArticle == ArticleType.Articulo69)
                         {
@@ -380,12 +382,15 @@ namespace AuditaNET.Forms.Articulo69
                         // AutoVerify. An automatic run finishes without waiting for a click.
                         if (AutoVerify == AutoStart.No)
                         {
-                            MessageBox.Show(MensajeVerificacion, " Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                            this.BeginInvoke((MethodInvoker)delegate
+                            {
+                                MessageBox.Show(MensajeVerificacion, " Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                            });
                         }
                     }
                     else
                     {
-                        if (!string.IsNullOrEmpty(textBoxListaEFC.Text))
+                        if (!string.IsNullOrEmpty(listaEFC))
                         {
                             // LRFC_TMP is cleared before each individual check, so IDs from a
                             // previous run do not carry into this one.
@@ -406,17 +411,20 @@ namespace AuditaNET.Forms.Articulo69
                             // form is closed and Consultar is turned back on here, because no
                             // verification will do it later.
                             VerificacionFinalizada = true;
-                            if (splashScreenManager1.IsSplashFormVisible)
+                            this.BeginInvoke((MethodInvoker)delegate
                             {
-                                splashScreenManager1.CloseWaitForm();
-                            }
-                            bbtnConsultar.Enabled = true;
-                            MessageBox.Show("No hay RFCs en la lista de Buscar RFCs", " Consultar", MessageBoxButtons.OK, MessageBoxIcon.None);
+                                if (splashScreenManager1.IsSplashFormVisible)
+                                {
+                                    splashScreenManager1.CloseWaitForm();
+                                }
+                                bbtnConsultar.Enabled = true;
+                                MessageBox.Show("No hay RFCs en la lista de Buscar RFCs", " Consultar", MessageBoxButtons.OK, MessageBoxIcon.None);
+                            });
                         }
                         // The list is recorded even when it was empty.
                         // VerAcuseVerifbarLargeButtonItem is enabled in both branches.
-                        ValidatedRFCsList = textBoxListaEFC.Text;
-                        VerAcuseVerifbarLargeButtonItem.Enabled = true;
+                        ValidatedRFCsList = listaEFC;
+                        this.BeginInvoke((MethodInvoker)delegate { VerAcuseVerifbarLargeButtonItem.Enabled = true; });
                     }
                 };
                 // The verification runs on a plain Thread. Starting it returns at once, so the
@@ -432,8 +440,11 @@ namespace AuditaNET.Forms.Articulo69
             {
 
                 // This runs as soon as the thread has been started, not when it finishes. Cancelar
-                // is disabled again right after being enabled above.
-                barLargeButtonItemCancelar.Enabled = false;
+                // stays enabled while the verification thread is still running.
+                if (hilo1 == null || !hilo1.IsAlive)
+                {
+                    barLargeButtonItemCancelar.Enabled = false;
+                }
             }
         }
 
