@@ -242,9 +242,13 @@ namespace AuditaNET.Forms.Articulo69
                                     InsertarRegistroVacio(proyect["Empresa"].ToString(), proyect["Division"].ToString());
                                 }
                             }
-                            catch
+                            catch (Exception ex)
                             {
-
+                                CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                                {
+                                    StepCustom = "ERROR",
+                                    StrValue = string.Format("{0} / {1}: {2}", proyect["Empresa"], proyect["Division"], ex.Message)
+                                });
                             }
                         }
                     }
@@ -265,7 +269,7 @@ namespace AuditaNET.Forms.Articulo69
             }
             catch (Exception ex)
             {
-
+                throw;
             }
             
             return dtConcentrado;
