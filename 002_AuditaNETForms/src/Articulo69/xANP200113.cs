@@ -28,7 +28,7 @@ namespace AuditaNET.Forms.Articulo69
         DataRow SucursalSeleccionada;
 
         int TotalEmpresas = 0, TotalSucursales = 0;
-        bool Guardado = false;
+        bool Guardado = true;
         public xANP200113()
         {
             InitializeComponent();
@@ -219,9 +219,13 @@ namespace AuditaNET.Forms.Articulo69
                     gridControl1.RefreshDataSource();                    
                     Id_Empresa = 0;
                     NombreEmpresa = string.Empty;
+                    Guardado = false;
                 }
             }
-            catch { }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message.ToString(), "barButtonItemEliminarEmpresa_ItemClick", MessageBoxButtons.OK);
+            }
         }
         private void barButtonItemGuardar_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
@@ -234,6 +238,11 @@ namespace AuditaNET.Forms.Articulo69
                     string carpetaActual = string.Format("{0}\\", Environment.CurrentDirectory);
                     // se llama la funcion que genera el XML con los datos de las sucursales
                     string sLayoutBuilder = GenerarXML();
+                    if (string.IsNullOrEmpty(sLayoutBuilder))
+                    {
+                        MessageBox.Show("No se pudo generar el archivo XML", "Guardar", MessageBoxButtons.OK);
+                        return;
+                    }
                     // se eliminan los espacios entre etiquetas del xml antes de guardarlo
                     sLayoutBuilder = Regex.Replace(sLayoutBuilder, ">\\s+<", "><", RegexOptions.None);
                     // This is the same working-folder file that GetEmpresasAuditaNET reads, so the
@@ -258,7 +267,7 @@ namespace AuditaNET.Forms.Articulo69
         private void xANP200113_FormClosing(object sender, FormClosingEventArgs e)
         {
             // si los grids tienen datos puede ser la primera vez, o se registraron cambios, el guardar es false
-            if (dtEmpresas.Rows.Count > TotalEmpresas || dtEmpresas.Rows.Count < TotalEmpresas || dtSucursales.Rows.Count > TotalSucursales || dtSucursales.Rows.Count < TotalSucursales)
+            if (Guardado == false || dtEmpresas.Rows.Count > TotalEmpresas || dtEmpresas.Rows.Count < TotalEmpresas || dtSucursales.Rows.Count > TotalSucursales || dtSucursales.Rows.Count < TotalSucursales)
             {
                 // no guardo deberemos preguntarle para salir o no 
                 if (Guardado == false)
@@ -372,10 +381,14 @@ namespace AuditaNET.Forms.Articulo69
                 frmEmpresaModificar.ShowDialog();
                 if (frmEmpresaModificar.nRow != null)
                 {
-                    // Positions 0 and 1 are ID_Empresa and Empresa. A changed id is not carried
+                    // Positions 0 and 1 are ID_Empresa and Empresa. A changed id is also carried
                     // over to that company's branches.
                     EmpresaSeleccionada[0] = frmEmpresaModificar.nRow[0];
                     EmpresaSeleccionada[1] = frmEmpresaModificar.nRow[1];
+                    foreach (DataRow rowSucursal in dtSucursales.Select(string.Format("ID_Empresa={0}", Id_Empresa)))
+                    {
+                        rowSucursal["ID_Empresa"] = EmpresaSeleccionada[0];
+                    }
                     Guardado = false;
                 }
 
@@ -489,8 +502,9 @@ namespace AuditaNET.Forms.Articulo69
                     }
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message.ToString(), "GetEmpresasAuditaNET", MessageBoxButtons.OK);
                
             }
 
