@@ -36,10 +36,17 @@ namespace AuditaNET.Forms.Articulo69
                 return;
             }
 
+            int idEmpresa;
+            if (!int.TryParse(TextEditID.Text, out idEmpresa))
+            {
+                MessageBox.Show("Favor de capturar un ID numérico.", "", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                return;
+            }
+
             // The row is created from dtEmpresas but never added to it; callers get a detached row
-            // with ID_Empresa typed int, so a non-numeric ID would throw here.
+            // with ID_Empresa typed int, so the ID is parsed before it is stored.
             this.nRow = dtEmpresas.NewRow();
-            this.nRow[0] = TextEditID.Text;
+            this.nRow[0] = idEmpresa;
             this.nRow[1] = textEditEmpresa.Text;
             this.Close();
         }
