@@ -225,9 +225,9 @@ namespace AuditaNET.Forms.Articulo69
                                 }
 
                             }
-                            catch
+                            catch (Exception ex)
                             {
-
+                                MessageBox.Show(string.Format("Error al consultar el historial de {0} ({1}): {2}", item["Empresa"], item["Division"], ex.Message));
                             }
                         }
                     }
