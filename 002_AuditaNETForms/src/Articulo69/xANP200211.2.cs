@@ -146,9 +146,9 @@ namespace AuditaNET.Forms.Articulo69
                         }
                         else
                         {
-                            // On the second tab the detail view passed is gridViewFacturas, while
-                            // the Excel button passes FacturasgridView for the same tab.
-                            ExportToExcel(nombreArchivo, RFCSgridView, gridViewFacturas, gridControl2, false, false);
+                            // On the second tab the detail view passed is FacturasgridView, as
+                            // the Excel button passes for the same tab.
+                            ExportToExcel(nombreArchivo, RFCSgridView, FacturasgridView, gridControl2, false, false);
                         }
 
                         List<string> Archivos = new List<string>();
@@ -429,6 +429,7 @@ namespace AuditaNET.Forms.Articulo69
                         digitalizador.Articulo = 1;
                     }
                     digitalizador.ShowDialog();
+                    digitalizador.Dispose();
                 }
                 else
                 {
@@ -458,6 +459,7 @@ namespace AuditaNET.Forms.Articulo69
                     digitalizador.Articulo = 1;
                 }
                 digitalizador.ShowDialog();
+                digitalizador.Dispose();
             }
         }
 
