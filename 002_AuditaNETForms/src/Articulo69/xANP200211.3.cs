@@ -57,7 +57,7 @@ namespace AuditaNET.Forms.Articulo69
                 // query leaves the grid blank rather than showing stale rows.
                 dtTempFacturasTemp = (DataTable)gridControl2.DataSource;
                 // Clone copies only the schema of dtBOLETINADOS, so dtBOLETINADOS must already be
-                // loaded; if it is null this throws and the empty catch swallows it.
+                // loaded; if it is null this throws and the catch reports it.
                 dtBOLETINADOSIndividual = dtBOLETINADOS.Clone();
 
                 if (dtTempFacturasTemp != null)
@@ -193,9 +193,15 @@ namespace AuditaNET.Forms.Articulo69
                     VerificacionFinalizada = true;
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                VerificarbarButtonItem.Enabled = true;
+                CancelarVerificacion = true;
+                VerificacionFinalizada = true;
+                if (!(ex is ThreadAbortException))
+                {
+                    MessageBox.Show("ValidateIndividualArticulo69B: " + ex.Message);
+                }
             }
         }
 
@@ -356,9 +362,8 @@ namespace AuditaNET.Forms.Articulo69
                             dsVALIDATIONS.Tables.Add(dtRFCsInternos);
                             ValidarDatatable = true;
                         }
-                        // The grid is bound to Tables[0], which is not necessarily "RFCInternos"
-                        // if other tables were added first.
-                        gridControl2.DataSource = dsVALIDATIONS.Tables[0];
+                        // The grid is bound to the "RFCInternos" table by name.
+                        gridControl2.DataSource = dsVALIDATIONS.Tables["RFCInternos"];
                         gridControl2.RefreshDataSource();
                     }
                 }
@@ -792,8 +797,8 @@ namespace AuditaNET.Forms.Articulo69
                 }
 
                 dtTempFacturasTemp = (DataTable)gridControl2.DataSource;
-                // Clone needs dtBOLETINADOS to be loaded; a null here is swallowed by the empty
-                // catch and the run never flags itself finished.
+                // Clone needs dtBOLETINADOS to be loaded; a null here is reported by the catch,
+                // which flags the run finished.
                 dtBOLETINADOSIndividual = dtBOLETINADOS.Clone();
 
                 if (dtTempFacturasTemp != null)
@@ -906,9 +911,15 @@ namespace AuditaNET.Forms.Articulo69
                     VerificacionFinalizada = true;
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-
+                VerificarbarButtonItem.Enabled = true;
+                CancelarVerificacion = true;
+                VerificacionFinalizada = true;
+                if (!(ex is ThreadAbortException))
+                {
+                    MessageBox.Show("ValidateIndividualArticulo69: " + ex.Message);
+                }
             }
         }
 
