@@ -12,6 +12,7 @@ using IOFile = System.IO.File;
 using Path = System.IO.Path;
 using FileInfo = System.IO.FileInfo;
 using System.Data;
+using System.Runtime.InteropServices;
 
 namespace AuditaNET.Forms.Articulo69
 {
@@ -154,7 +155,8 @@ namespace AuditaNET.Forms.Articulo69
                 // The bitmap is turned into an icon handle that is reused for every balloon shown
                 // during this run.
                 Bitmap bmpIcon = new Bitmap(Resources.Search);
-                Icon icon = Icon.FromHandle(bmpIcon.GetHicon());
+                IntPtr hIcon = bmpIcon.GetHicon();
+                Icon icon = Icon.FromHandle(hIcon);
 
                 try {
 
@@ -197,11 +199,21 @@ namespace AuditaNET.Forms.Articulo69
                     getNotifyIcon(icon, CurrentArticle.ToString(), CurrentArticle.ToString(), "verifyRFCs: " + ex.Message, ToolTipIcon.Error, 3000);
                     this.Close();
                 }
+                finally {
+                    icon.Dispose();
+                    // The handle is a Windows icon only on Windows; Mono has no user32 DestroyIcon.
+                    if (Environment.OSVersion.Platform == PlatformID.Win32NT)
+                        DestroyIcon(hIcon);
+                    bmpIcon.Dispose();
+                }
             }
         }
         #endregion
 
         #region [ METHODS ]
+
+        [DllImport("user32.dll", SetLastError = true)]
+        private static extern bool DestroyIcon(IntPtr hIcon);
         
         /// <summary>
         /// Config notify icon
