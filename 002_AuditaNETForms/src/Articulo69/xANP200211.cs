@@ -429,13 +429,15 @@ namespace AuditaNET.Forms.Articulo69
                 timer1.Enabled = true;
                 timer1.Start();
                 // The verification body runs on a separate thread, so its branch is chosen from
-                // the tab that is selected when the thread runs, not when the button was clicked.
+                // the tab and RFC list read here, when the button was clicked.
                 // The worker never reports back directly; it only sets the counters and flags that
                 // timer1 polls.
+                bool esGeneral = xtraTabControl1.SelectedTabPage == xtraTabPage1;
+                bool hayRFCs = !String.IsNullOrWhiteSpace(textBoxListaEFC.Text);
                 EjecurarVerificacion = new ThreadStart(() =>
                 {
                     //Boletinados
-                    if (xtraTabControl1.SelectedTabPage == xtraTabPage1)
+                    if (esGeneral)
                     {
                         //Consulta masiva para Boletinados
                         if (CurrentArticle == ArticleType.Articulo69)
@@ -449,7 +451,7 @@ namespace AuditaNET.Forms.Articulo69
                     }
                     else //Individual
                     {
-                        if(!String.IsNullOrWhiteSpace(textBoxListaEFC.Text))
+                        if(hayRFCs)
                         {
                             if (CurrentArticle == ArticleType.Articulo69)
                             {
@@ -462,7 +464,7 @@ namespace AuditaNET.Forms.Articulo69
                         }
                         else
                         {
-                            MessageBox.Show("No hay RFCs en la lista de Buscar RFCs", " Consultar", MessageBoxButtons.OK);
+                            this.Invoke((MethodInvoker)(() => MessageBox.Show("No hay RFCs en la lista de Buscar RFCs", " Consultar", MessageBoxButtons.OK)));
                             CancelarVerificacion = true;
                             VerificacionFinalizada = true;
                         }
