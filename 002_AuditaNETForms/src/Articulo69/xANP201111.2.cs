@@ -240,9 +240,9 @@ namespace AuditaNET.Forms.Articulo69
                 {
                     this.ValidarDatatable = true;
                 }
-                // Tables[0] is bound here rather than the table name. It is the new "RFCInternos"
-                // only when it is the first table in the set.
-                gridControl2.DataSource = dsVALIDATIONS.Tables[0];
+                // The table is bound by name, so the new "RFCInternos" is shown wherever it sits
+                // in the set.
+                gridControl2.DataSource = dsVALIDATIONS.Tables["RFCInternos"];
                 gridControl2.RefreshDataSource();
             }
             else
@@ -313,8 +313,8 @@ namespace AuditaNET.Forms.Articulo69
                 }
                 // The wait form closes when every RFC has been counted and the worker has marked
                 // itself finished, or when a cancel was requested and the worker has finished. A
-                // run with zero RFCs to check only closes through the cancel path.
-                if ((Total_Encontrado == Total_A_Verificar && Total_A_Verificar > 0 &&
+                // run with zero RFCs to check closes once the worker has marked itself finished.
+                if ((Total_Encontrado == Total_A_Verificar &&
                      VerificacionFinalizada) || (CancelarVerificacion && VerificacionFinalizada))
                 {
                     if (splashScreenManager1.IsSplashFormVisible)
@@ -591,6 +591,10 @@ namespace AuditaNET.Forms.Articulo69
                         }
                     }
                 }
+                else
+                {
+                    VerificacionFinalizada = true;
+                }
             }
             catch (Exception exception)
             {
@@ -713,9 +717,19 @@ namespace AuditaNET.Forms.Articulo69
                         }
                     }
                 }
+                else
+                {
+                    this.VerificacionFinalizada = true;
+                }
             }
-            catch (Exception)
+            catch (Exception exception)
             {
+                if (!(exception is ThreadAbortException))
+                {
+                    MessageBox.Show("bbtnConsultar_ItemClick: " + exception.Message);
+                }
+                this.Total_Encontrado = this.Total_A_Verificar;
+                this.VerificacionFinalizada = true;
             }
         }
     }
