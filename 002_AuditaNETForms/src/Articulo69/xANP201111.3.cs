@@ -187,8 +187,8 @@ namespace AuditaNET.Forms.Articulo69
                             ValidarDatatable = true;
                         }
 
-                        // Binds whatever table is at index 0 of the set, not the table by name.
-                        gridControl2.DataSource = dsVALIDATIONS.Tables[0];
+                        // Binds the RFCInternos table of the set by name.
+                        gridControl2.DataSource = dsVALIDATIONS.Tables["RFCInternos"];
                         gridControl2.RefreshDataSource();
                     }
                 }
@@ -271,6 +271,7 @@ namespace AuditaNET.Forms.Articulo69
                 // selected.
                 dtBOLETINADOS = BAL_Articulo69.GetBoletinados(comboBoxEditOrigen.SelectedIndex);
                 Total_A_Verificar = dtBOLETINADOS.Rows.Count;
+                TotalRegistros = Total_A_Verificar;
 
                 // Only rows flagged IsArticulo69 enter the filter. When none are flagged, filtro
                 // stays empty.
@@ -280,6 +281,7 @@ namespace AuditaNET.Forms.Articulo69
 
                     if (Convert.ToBoolean(item["IsArticulo69"]))
                     {
+                        RFCs_ENCONTRADOS++;
                         if (string.IsNullOrEmpty(filtro))
                         {
                             filtro = "'" + item["RFC"] + "'";
@@ -312,7 +314,7 @@ namespace AuditaNET.Forms.Articulo69
                 Total_Encontrado = Total_A_Verificar;
 
                 //Guarda en Bitacora.
-                GuardarBitacoraVerificacion(RFCs_ENCONTRADOS, TotalRegistros, filtro, Message, "Verificacion");
+                GuardarBitacoraVerificacion(TotalRegistros, RFCs_ENCONTRADOS, filtro, Message, "Verificacion");
 
                 bbtnConsultar.Enabled = true;
                 VerificacionFinalizada = true;
@@ -330,6 +332,10 @@ namespace AuditaNET.Forms.Articulo69
                         MessageBox.Show("La verificación a sido cancelado", "Cancelar", MessageBoxButtons.OK, MessageBoxIcon.Information);
                     }
                 }
+            }
+            catch (ThreadAbortException)
+            {
+                throw;
             }
             catch (Exception ex)
             {
@@ -393,7 +399,7 @@ namespace AuditaNET.Forms.Articulo69
                                 newRow["IsArticulo69"] = row["IsArticulo69"];
                                 newRow["EstatusInvestigacion"] = row["EstatusInvestigacion"];
                                 newRow["Message"] = row["Message"];
-                                newRow["Persona"] = row["Message"];
+                                newRow["Persona"] = row["Persona"];
                                 newRow["FechaInicial"] = row["FechaInicial"];
                                 newRow["FechaPublicacion"] = row["FechaPublicacion"];
                                 newRow["Origen"] = row["Origen"];
@@ -563,6 +569,7 @@ namespace AuditaNET.Forms.Articulo69
                 {
                     // The total is the number of comma-separated items, so 'A','B' counts as 2.
                     Total_A_Verificar = filtro.Split(',').Length;
+                    TotalRegistros = Total_A_Verificar;
                     int RFCs_Actualizados = 0;
                     
                     dtBOLETINADOSIndividual = BAL_Articulo69.GetBoletinadosRFC(filtro);
@@ -573,6 +580,7 @@ namespace AuditaNET.Forms.Articulo69
                         Total_Encontrado++;
                         if (Convert.ToBoolean(item["IsArticulo69"]))
                         {
+                            RFCs_ENCONTRADOS++;
                             // An ID of 0 means the row is not yet linked to a stored record.
                             // ValidarRFC looks it up by RFC and Tipo, and when the result is still
                             // 0 the row is inserted.
@@ -632,7 +640,7 @@ namespace AuditaNET.Forms.Articulo69
 
                     //Guarda en Bitacora.
 
-                    GuardarBitacoraVerificacion(RFCs_ENCONTRADOS, TotalRegistros, Origen, Message, "Verificacion");
+                    GuardarBitacoraVerificacion(TotalRegistros, RFCs_ENCONTRADOS, Origen, Message, "Verificacion");
 
                     Total_Encontrado = Total_A_Verificar;
                     bbtnConsultar.Enabled = true;
@@ -650,8 +658,13 @@ namespace AuditaNET.Forms.Articulo69
                     }
                 }
             }
-            catch (Exception)
+            catch (ThreadAbortException)
             {
+                throw;
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show("ValidateIndividualArticulo69: " + ex.Message);
             }
         }
 
