@@ -373,16 +373,18 @@ namespace AuditaNET.Forms.Articulo69
                 // progress while the work runs in the background.
                 timer1.Enabled = true;
                 timer1.Start();
-                // The verification body runs on a separate thread, yet it reads
-                // xtraTabControl1.SelectedTabPage and textBoxListaEFC.Text and can show a
-                // MessageBox from that thread. These are WinForms controls owned by the UI thread,
+                // The verification body runs on a separate thread, so the selected tab and
+                // textBoxListaEFC.Text are read here on the UI thread, and its MessageBox is
+                // marshalled back. These are WinForms controls owned by the UI thread,
                 // so any new work in this lambda that touches controls has to be marshalled back
                 // with Invoke or BeginInvoke.
+                bool esTabGeneral = xtraTabControl1.SelectedTabPage == xtraTabPage1;
+                string listaEFC = textBoxListaEFC.Text;
                 EjecurarVerificacion = new ThreadStart(() => 
                 {
                     // The selected tab decides the mode. The first tab checks every registered tax
                     // ID, and the second tab checks only the IDs typed into textBoxListaEFC.
-                    if (xtraTabControl1.SelectedTabPage == xtraTabPage1)
+                    if (esTabGeneral)
                     {
                         if (CurrentArticle == ArticleType.Articulo69)
                         {
@@ -399,7 +401,7 @@ namespace AuditaNET.Forms.Articulo69
                         // An empty typed list never starts an individual validation. In that case
                         // only a message is shown, and the Cancel button stays enabled and
                         // Consultar stays disabled because nothing here restores them.
-                        if (!string.IsNullOrEmpty(textBoxListaEFC.Text))
+                        if (!string.IsNullOrEmpty(listaEFC))
                         {
                             if (CurrentArticle == ArticleType.Articulo69)
                             {
@@ -410,7 +412,7 @@ namespace AuditaNET.Forms.Articulo69
                         }
                         else
                         {
-                            MessageBox.Show("No hay RFCs en la lista de Buscar RFCs", " Consultar", MessageBoxButtons.OK);
+                            this.BeginInvoke(new Action(() => MessageBox.Show("No hay RFCs en la lista de Buscar RFCs", " Consultar", MessageBoxButtons.OK)));
                         }
                     }
                 });
