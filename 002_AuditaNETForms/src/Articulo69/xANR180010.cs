@@ -335,6 +335,8 @@ namespace AuditaNET.Forms.Articulo69
                         CLS_ReportBAL oReportBAL = new CLS_ReportBAL();
                         ArrayList arrGMaestraIds = new ArrayList();
                         string strGMaestraIds = string.Empty;
+                        string strGMaestraIdsSAT = string.Empty;
+                        CLS_ReportInfo oReportInfoSAT = null;
 
                         SetProgramMessage("Gerando Reporte...");
 
@@ -344,10 +346,10 @@ namespace AuditaNET.Forms.Articulo69
                             {
                                 if (Convert.ToBoolean(drSelected["IsAuditaNet"]))
                                 {
-                                    // oReportInfo is overwritten on every pass, so a mixed
-                                    // selection is printed with the report chosen for the last
-                                    // row's source (IsAuditaNet).
-                                    oReportInfo = oReportBAL.GetReport("GetComprobantesSAT");
+                                    // SAT rows keep their own report and ID list, so a mixed
+                                    // selection prints each row with the report chosen for its
+                                    // own source (IsAuditaNet).
+                                    oReportInfoSAT = oReportBAL.GetReport("GetComprobantesSAT");
                                 }
                                 else
                                 {
@@ -356,7 +358,7 @@ namespace AuditaNET.Forms.Articulo69
 
                                 // A missing report definition aborts the whole preview before any
                                 // QR code is built.
-                                if (oReportInfo == null)
+                                if ((Convert.ToBoolean(drSelected["IsAuditaNet"]) ? oReportInfoSAT : oReportInfo) == null)
                                 {
                                     throw new Exception("No se ha encontrado el reporte.");
                                 }
@@ -364,7 +366,10 @@ namespace AuditaNET.Forms.Articulo69
                                 oGMaestraInfo.ID = Convert.ToInt32(drSelected["num_doc"]);
                                 // The selected IDs are joined into one comma-separated string, for
                                 // example 101, 205 and 317 become "101,205,317".
-                                strGMaestraIds = string.IsNullOrEmpty(strGMaestraIds) ? oGMaestraInfo.ID.ToString() : string.Format("{0},{1}", strGMaestraIds, oGMaestraInfo.ID);
+                                if (Convert.ToBoolean(drSelected["IsAuditaNet"]))
+                                    strGMaestraIdsSAT = string.IsNullOrEmpty(strGMaestraIdsSAT) ? oGMaestraInfo.ID.ToString() : string.Format("{0},{1}", strGMaestraIdsSAT, oGMaestraInfo.ID);
+                                else
+                                    strGMaestraIds = string.IsNullOrEmpty(strGMaestraIds) ? oGMaestraInfo.ID.ToString() : string.Format("{0},{1}", strGMaestraIds, oGMaestraInfo.ID);
                                 drSelected["Marcar"] = false;
                             }
                         }
@@ -378,7 +383,10 @@ namespace AuditaNET.Forms.Articulo69
                         // oGMaestraInfo is reused across the loop, so its ID here is the last
                         // selected row's ID. Only that document gets a QR code built before the
                         // report runs.
-                        oGComprobanteInfo = (new CLS_gComproanteSAT_BAL()).GetEntityObject(oGMaestraInfo.ID);
+                        if (Convert.ToBoolean(adrSelected[adrSelected.Length - 1]["IsAuditaNet"]))
+                            oGComprobanteInfo = (new CLS_gComproanteSAT_BAL()).GetEntityObject(oGMaestraInfo.ID);
+                        else
+                            oGComprobanteInfo = new CLS_gComprobanteBAL().GetEntityObject(oGMaestraInfo.ID);
                         if (oGComprobanteInfo != null)
                         {
                             clsBalQRCode.BuildAndInsertQRCode(99, oGMaestraInfo.ID, (decimal)oGMaestraInfo.Total, (decimal)oGMaestraInfo.TipoDeCambio, oGMaestraInfo.VersionCFDI, oGComprobanteInfo.SelloCFD, oGMaestraInfo.RFCReceptor, oGMaestraInfo.uuid, 2);
@@ -391,7 +399,10 @@ namespace AuditaNET.Forms.Articulo69
 
                         // The QR row inserted above must exist while the report runs. It is
                         // deleted right after, so the delete must stay after PerformReport.
-                        oReport.PerformReport(oReportInfo.Id, arrGMaestraIds, 0);
+                        if (!string.IsNullOrEmpty(strGMaestraIds))
+                            oReport.PerformReport(oReportInfo.Id, arrGMaestraIds, 0);
+                        if (!string.IsNullOrEmpty(strGMaestraIdsSAT))
+                            oReport.PerformReport(oReportInfoSAT.Id, new ArrayList { strGMaestraIdsSAT }, 0);
 
                         clsBalQRCode.DeleteQRCode(99, oGMaestraInfo.ID);
 
@@ -557,16 +568,18 @@ namespace AuditaNET.Forms.Articulo69
                     if (adrSelected != null && adrSelected.Length >= 1)
                     {
                         string txtFilePath = "";
-                        System.Windows.Forms.SaveFileDialog fsave = new SaveFileDialog()
+                        using (System.Windows.Forms.SaveFileDialog fsave = new SaveFileDialog()
                         {
-                            FileName = "Save Here"
-
-                        };
-                        if (fsave.ShowDialog() == System.Windows.Forms.DialogResult.OK)
+                            FileName = "Save Here",
+                            RestoreDirectory = true
+                        })
                         {
-                            // As in the XML download, only the folder is used. A cancelled dialog
-                            // skips the whole export.
-                            txtFilePath = Path.GetDirectoryName(fsave.FileName);
+                            if (fsave.ShowDialog() == System.Windows.Forms.DialogResult.OK)
+                            {
+                                // As in the XML download, only the folder is used. A cancelled dialog
+                                // skips the whole export.
+                                txtFilePath = Path.GetDirectoryName(fsave.FileName);
+                            }
                         }
                         if (!string.IsNullOrEmpty(txtFilePath))
                         {
