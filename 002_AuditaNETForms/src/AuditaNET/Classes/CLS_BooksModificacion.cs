@@ -131,6 +131,10 @@ namespace AuditaNET.Classes
                     ModifyColumnDataType(TableNameGComprobanteSATENC, columnName);
                 }
             }
+            else
+            {
+                ModificaciongComprobanteSATDET();
+            }
         }
 
 
@@ -151,8 +155,8 @@ namespace AuditaNET.Classes
             {
                 Console.WriteLine("La columna " + columnName + " no es de tipo numeric(11,0).");
 
-                // The primary key and both columns are only changed when NUM_DOC has an index.
-                // Without one, the method only writes a message and alters nothing.
+                // When NUM_DOC has an index, its indexes are rebuilt around the change. Without one,
+                // only the primary key on idDet is dropped and added back around both changes.
                 if (ColumnHasIndexes(TableNameGComprobanteSATENC, columnName))
                 {
                     Console.WriteLine("La columna " + columnName + " tiene índices.");
@@ -200,6 +204,10 @@ namespace AuditaNET.Classes
                     catch (Exception ex)
                     {
                         RecreateIndexes(TableNameGComprobanteSATENC, indexDataTableGComprobanteSATENC);
+                        if (!string.IsNullOrWhiteSpace(primaryKeyNameIdDet))
+                        {
+                            RecreatePrimaryKey(TableNameGComprobanteSATENC, primaryKeyNameIdDet, columnNameidDET);
+                        }
                         throw ex;
                     }
 
@@ -207,6 +215,17 @@ namespace AuditaNET.Classes
                 else
                 {
                     Console.WriteLine("La columna " + columnName + " no tiene índices.");
+                    string primaryKeyNameIdDet = GetPrimaryKeyName(TableNameGComprobanteSATENC, columnNameidDET);
+                    DropPrimaryKey(TableNameGComprobanteSATENC, primaryKeyNameIdDet);
+                    try
+                    {
+                        ModifyColumnDataType(TableNameGComprobanteSATENC, columnName);
+                        ModifyColumnDataTypeidDet(TableNameGComprobanteSATENC, columnNameidDET);
+                    }
+                    finally
+                    {
+                        RecreatePrimaryKey(TableNameGComprobanteSATENC, primaryKeyNameIdDet, columnNameidDET);
+                    }
                 }
             }
         }
@@ -444,8 +463,8 @@ namespace AuditaNET.Classes
                 {
                     Console.WriteLine("La columna " + columnName + " no es de tipo numeric(11,0).");
 
-                    // Unlike the other methods, this branch has no else, so an unindexed NUM_DOC
-                    // that has the wrong type is left as it is.
+                    // An unindexed NUM_DOC that has the wrong type is altered directly in the else
+                    // below.
                     if (ColumnHasIndexes(tableName, columnName))
                     {
                         Console.WriteLine("La columna " + columnName + " tiene índices.");
@@ -473,6 +492,11 @@ namespace AuditaNET.Classes
                         }
 
                         RecreateIndexes(tableName, indexDataTableGmaestraSAT);
+                    }
+                    else
+                    {
+                        Console.WriteLine("La columna " + columnName + " no tiene índices.");
+                        ModifyColumnDataType(tableName, columnName);
                     }
                 }
 
@@ -541,6 +565,11 @@ namespace AuditaNET.Classes
                             RecreatePrimaryKey(tableName, primaryKeyNameCveEnc, columnName2);
                         }
 
+                    }
+                    else
+                    {
+                        Console.WriteLine("La columna " + columnName2 + " no tiene índices.");
+                        ModifyColumnDataType(tableName, columnName2);
                     }
                 }
             }
@@ -727,7 +756,9 @@ namespace AuditaNET.Classes
                 // IF EXISTS makes a repeated drop a no-op. This covers an index that disappeared
                 // together with a primary key dropped earlier.
                 string query =
-                    "IF EXISTS (SELECT 1 FROM sys.indexes WHERE name = '" + SqlLiteral(indexName) + "' AND object_id = OBJECT_ID('" + SqlLiteral(tableName) + "')) " +
+                    "IF EXISTS (SELECT 1 FROM sys.indexes WHERE name = '" + SqlLiteral(indexName) + "' AND object_id = OBJECT_ID('" + SqlLiteral(tableName) + "') AND (is_primary_key = 1 OR is_unique_constraint = 1)) " +
+                    "    ALTER TABLE " + tableName + " DROP CONSTRAINT " + SqlName(indexName) + " " +
+                    "ELSE IF EXISTS (SELECT 1 FROM sys.indexes WHERE name = '" + SqlLiteral(indexName) + "' AND object_id = OBJECT_ID('" + SqlLiteral(tableName) + "')) " +
                     "    DROP INDEX " + SqlName(indexName) + " ON " + tableName;
 
                 SqlHelper.ExecuteNonQuery(query, CONFIG.SystemConnectionString);
@@ -749,7 +780,7 @@ namespace AuditaNET.Classes
 
                 // Separar las columnas incluidas de las columnas clave
                 IEnumerable<string> includedColumns = rowGroup.Where(row => !row.Field<bool>("IsKeyColumn")).Select(row => SqlName(row["Column"].ToString()));
-                IEnumerable<string> keyColumns = rowGroup.Where(row => row.Field<bool>("IsKeyColumn")).Select(row => SqlName(row["Column"].ToString()));
+                IEnumerable<string> keyColumns = rowGroup.Where(row => row.Field<bool>("IsKeyColumn")).Select(row => SqlName(row["Column"].ToString()) + (row.Field<bool>("IsDescending") ? " DESC" : ""));
 
                 // Construir la sentencia CREATE INDEX
                 string includedColumnsString = string.Join(", ", includedColumns);
@@ -757,20 +788,35 @@ namespace AuditaNET.Classes
 
                 // The INCLUDE clause is emitted only when the index had included columns, because
                 // an empty INCLUDE () list would make the statement invalid.
-                string query = string.IsNullOrEmpty(includedColumnsString) ?
-                    $"CREATE {type} INDEX {SqlName(indexName)} ON {tableName}({keyColumnsString})" :
-                    $"CREATE {type} INDEX {SqlName(indexName)} ON {tableName}({keyColumnsString}) INCLUDE ({includedColumnsString})";
+                string unique = firstRow.Field<bool>("IsUnique") ? "UNIQUE " : "";
+                string constraintKind = firstRow.Field<bool>("IsPrimaryKey") ? "PRIMARY KEY" : "UNIQUE";
+                string query = firstRow.Field<bool>("IsPrimaryKey") || firstRow.Field<bool>("IsUniqueConstraint") ?
+                    $"ALTER TABLE {tableName} ADD CONSTRAINT {SqlName(indexName)} {constraintKind} {type} ({keyColumnsString})" :
+                    string.IsNullOrEmpty(includedColumnsString) ?
+                    $"CREATE {unique}{type} INDEX {SqlName(indexName)} ON {tableName}({keyColumnsString})" :
+                    $"CREATE {unique}{type} INDEX {SqlName(indexName)} ON {tableName}({keyColumnsString}) INCLUDE ({includedColumnsString})";
 
                 SqlHelper.ExecuteNonQuery(query, CONFIG.SystemConnectionString);
             }
         }
 
 
+        private static string NullClause(string tableName, string columnName)
+        {
+            // Keeps the column's current nullability, since ALTER COLUMN without it may allow nulls.
+            string query =
+                "SELECT is_nullable FROM sys.columns " +
+                "WHERE object_id = OBJECT_ID('" + SqlLiteral(tableName) + "') " +
+                "AND name = '" + SqlLiteral(columnName) + "'";
+            object result = SqlHelper.ExecuteScalar(query, CONFIG.SystemConnectionString);
+            return result != null && result != DBNull.Value && !Convert.ToBoolean(result) ? " NOT NULL" : " NULL";
+        }
+
         private static void ModifyColumnDataType(string tableName, string columnName)
         {
             string query =
                 "ALTER TABLE " + tableName + " " +
-                "ALTER COLUMN " + SqlName(columnName) + " NUMERIC(11, 0)";
+                "ALTER COLUMN " + SqlName(columnName) + " NUMERIC(11, 0)" + NullClause(tableName, columnName);
             SqlHelper.ExecuteNonQuery(query, CONFIG.SystemConnectionString);
         }
 
@@ -778,7 +824,7 @@ namespace AuditaNET.Classes
         {
             string query =
                 "ALTER TABLE " + tableName + " " +
-                "ALTER COLUMN " + SqlName(columnName) + " NUMERIC(11, 0)";
+                "ALTER COLUMN " + SqlName(columnName) + " NUMERIC(11, 0)" + NullClause(tableName, columnName);
             SqlHelper.ExecuteNonQuery(query, CONFIG.SystemConnectionString);
         }
 
@@ -809,6 +855,10 @@ namespace AuditaNET.Classes
                 indexDataTable.Columns.Add("Column", typeof(string));
                 indexDataTable.Columns.Add("IsKeyColumn", typeof(bool));
                 indexDataTable.Columns.Add("Pertenece", typeof(int)); // Columna para marcar a qué índice pertenece la fila
+                indexDataTable.Columns.Add("IsDescending", typeof(bool));
+                indexDataTable.Columns.Add("IsUnique", typeof(bool));
+                indexDataTable.Columns.Add("IsPrimaryKey", typeof(bool));
+                indexDataTable.Columns.Add("IsUniqueConstraint", typeof(bool));
 
                 // The counter starts at zero and is raised before rows are added, so Pertenece
                 // values run from 1 to the number of index names given. An empty name array yields
@@ -828,11 +878,12 @@ namespace AuditaNET.Classes
 
                     // Consulta para obtener las columnas del índice
                     string query =
-                        "SELECT ic.index_column_id, c.name, ic.is_included_column " +
+                        "SELECT ic.index_column_id, c.name, ic.is_included_column, ic.is_descending_key, i.is_unique, i.is_primary_key, i.is_unique_constraint " +
                         "FROM sys.indexes i " +
                         "INNER JOIN sys.index_columns ic ON i.object_id = ic.object_id AND i.index_id = ic.index_id " +
                         "INNER JOIN sys.columns c ON i.object_id = c.object_id AND ic.column_id = c.column_id " +
-                        "WHERE i.name = '" + SqlLiteral(name) + "' AND i.object_id = OBJECT_ID('" + SqlLiteral(tableName) + "')";
+                        "WHERE i.name = '" + SqlLiteral(name) + "' AND i.object_id = OBJECT_ID('" + SqlLiteral(tableName) + "') " +
+                        "ORDER BY ic.is_included_column, ic.key_ordinal, ic.index_column_id";
 
 
                     DataTable reader = SqlHelper.ExecuteDatatable(query, CONFIG.SystemConnectionString);
@@ -849,6 +900,10 @@ namespace AuditaNET.Classes
                         // split key and INCLUDE lists.
                         row["IsKeyColumn"] = !Convert.ToBoolean(dr["is_included_column"]); // La columna está en los campos clave si is_included_column es falso
                         row["Pertenece"] = indexCounter; // Asignar el valor de indexCounter a la columna Pertenece
+                        row["IsDescending"] = Convert.ToBoolean(dr["is_descending_key"]);
+                        row["IsUnique"] = Convert.ToBoolean(dr["is_unique"]);
+                        row["IsPrimaryKey"] = Convert.ToBoolean(dr["is_primary_key"]);
+                        row["IsUniqueConstraint"] = Convert.ToBoolean(dr["is_unique_constraint"]);
                         indexDataTable.Rows.Add(row);
                     }
                 }
@@ -903,6 +958,8 @@ namespace AuditaNET.Classes
             object result = SqlHelper.ExecuteScalar(query, CONFIG.SystemConnectionString);
             return result != null ? result.ToString() : null;
         }
+        private static readonly Dictionary<string, string> droppedPrimaryKeyColumns = new Dictionary<string, string>();
+
         private static void DropPrimaryKey(string tableName, string primaryKeyName)
         {
             try
@@ -910,6 +967,15 @@ namespace AuditaNET.Classes
                 // An empty name means there is no key to drop, so no statement is sent.
                 if (!string.IsNullOrEmpty(primaryKeyName))
                 {
+                    string columnsQuery =
+                        "SELECT c.name, ic.is_descending_key FROM sys.indexes i " +
+                        "INNER JOIN sys.index_columns ic ON i.object_id = ic.object_id AND i.index_id = ic.index_id " +
+                        "INNER JOIN sys.columns c ON ic.object_id = c.object_id AND ic.column_id = c.column_id " +
+                        "WHERE i.object_id = OBJECT_ID('" + SqlLiteral(tableName) + "') AND i.name = '" + SqlLiteral(primaryKeyName) + "' AND i.is_primary_key = 1 " +
+                        "ORDER BY ic.key_ordinal";
+                    DataTable keyColumns = SqlHelper.ExecuteDatatable(columnsQuery, CONFIG.SystemConnectionString);
+                    droppedPrimaryKeyColumns[tableName + "|" + primaryKeyName] = string.Join(", ", keyColumns.AsEnumerable().Select(r => SqlName(r["name"].ToString()) + (Convert.ToBoolean(r["is_descending_key"]) ? " DESC" : "")));
+
                     string query =
                         "    ALTER TABLE " + tableName + " DROP CONSTRAINT " + SqlName(primaryKeyName) + "; ";
 
@@ -926,11 +992,17 @@ namespace AuditaNET.Classes
         {
             try
             {
-                // The key is rebuilt on the single given column only.
+                // The key is rebuilt on the columns it had when it was dropped, or on the given
+                // column when those are not known.
                 if (!string.IsNullOrEmpty(primaryKeyName))
                 {
+                    string keyColumns;
+                    if (!droppedPrimaryKeyColumns.TryGetValue(tableName + "|" + primaryKeyName, out keyColumns) || string.IsNullOrEmpty(keyColumns))
+                    {
+                        keyColumns = SqlName(columnName);
+                    }
                     string query =
-                        "ALTER TABLE " + tableName + " ADD CONSTRAINT " + SqlName(primaryKeyName) + " PRIMARY KEY (" + SqlName(columnName) + "); ";
+                        "ALTER TABLE " + tableName + " ADD CONSTRAINT " + SqlName(primaryKeyName) + " PRIMARY KEY (" + keyColumns + "); ";
 
                     SqlHelper.ExecuteNonQuery(query, CONFIG.SystemConnectionString);
                 }
