@@ -40,7 +40,7 @@ namespace AuditaNET.Classes
             if (string.IsNullOrEmpty(uuids))
             {
               uuids = row["UUID"].ToString();
-              ids = string.Format("'{0}'", row["ID"].ToString().Replace("'", "''"));
+              ids = (ids == null ? "" : ids + ",") + string.Format("'{0}'", row["ID"].ToString().Replace("'", "''"));
             }
             else
             {
@@ -74,6 +74,7 @@ namespace AuditaNET.Classes
                 loggedIn = false;
               else if (satProcessXanc100013.WebBrowserSAT != null && satProcessXanc100013.WebBrowserSAT.Document != null && satProcessXanc100013.WebBrowserSAT.Document.GetElementById("ctl00_MainContent_UpnlBusqueda") == null)
                 loggedIn = false;
+              satProcessXanc100013.Dispose();
               // Only the third failure throws; earlier failures loop and open a new login dialog
               // with the next attempt number.
               if (!loggedIn && attempt == 3)
@@ -87,6 +88,7 @@ namespace AuditaNET.Classes
               satProcessXanc590010.UUIDEmitidos = uuids;
             satProcessXanc590010.IsAuto = true;
             satProcessXanc590010.ShowDialog();
+            satProcessXanc590010.Dispose();
             // Rows are marked 'ok' only after the download dialog closes, so a throw before this
             // line leaves them pending for the next run.
             string strSql2 = "update TEMPUUID set procesado = 'ok' where id in (" + ids + ") ";
