@@ -668,6 +668,7 @@ namespace AuditaNET.Classes
 							}
 							catch
 							{
+								SATBrowser.Navigate("https://portalcfdi.facturaelectronica.sat.gob.mx/");
 							}
 						}
 					}
