@@ -304,7 +304,7 @@ namespace AuditaNET.Classes
                 string TablaCFDISAT = gMaestraDAl.GetHeaderTableName("gMaestraSAT");
                 string FechaConFiltro = "";
 
-                if (ConfGeneralInfo.TipoFecha == "Fecha de Facturacion")
+                if (ConfGeneralInfo.TipoFecha == "Fecha de Facturación")
                 {
                     FechaConFiltro = "FechaFacturacionSAT";
                 }
