@@ -28,7 +28,7 @@ namespace AuditaNET.Classes
     {
         /// <summary>
         /// Test import of one CFDI file chosen in the test form. It runs the normal import steps,
-        /// then repeats the whole attempt until InsertBooksSAT returns an empty string. Each file
+        /// then repeats the whole attempt once if InsertBooksSAT returns a non-empty string. Each file
         /// is logged in gBitacoraSAT; failed files are moved to the error folder.
         /// </summary>
         public void test_bulk(string XMLFile_)
@@ -834,14 +834,15 @@ namespace AuditaNET.Classes
                         TerminoDescargas = Convert.ToBoolean(statusProcesos.Rows[0]["DownloadFinished"]);
                         TerminoBusqueda = Convert.ToBoolean(statusProcesos.Rows[0]["SearchFinished"]);
                     }
-                    // numIntentos stays 0 in this method, so the 10-second pause follows every
-                    // attempt, including the last.
+                    // The 10-second pause follows only the first attempt, so a failed insert is
+                    // retried once.
                     if (numIntentos == 0)
                     {
                         System.Threading.Thread.Sleep(10000);
                     }
+                    numIntentos++;
                 }
-                while (resultadoInsert != "");
+                while (resultadoInsert != "" && numIntentos == 1);
             }
             catch (Exception ex2)
             {
