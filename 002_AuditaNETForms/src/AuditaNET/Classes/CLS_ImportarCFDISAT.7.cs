@@ -208,15 +208,15 @@ namespace AuditaNET.Classes
                 // Abrir el directorio y identificar cuantos archivos hay; se agrupan en bloques de 2000 archivos.
                 MssgGeneral = "Cargando información de directorio...";
                 DirectoryInfo _dirInfo = new DirectoryInfo(PathXMLs);
-                int CountXMLFiles = _dirInfo.GetFiles("*.xml").Count();
+                var xmlFiles = _dirInfo.GetFiles("*.xml");
+                int CountXMLFiles = xmlFiles.Count();
                 var FilesList = new List<List<string>>();
                 var fileNames = new List<string>();
                 int filesADD = 0;
                 int filesAdd = 0;
 
-                // GetFiles is called again here. Batching relies on this listing matching the
-                // earlier count.
-                foreach (var _fileInfo in _dirInfo.GetFiles("*.xml"))
+                // The same listing is used here, so batching matches the earlier count.
+                foreach (var _fileInfo in xmlFiles)
                 {
                     fileNames.Add(_fileInfo.FullName);
                     filesAdd++;
