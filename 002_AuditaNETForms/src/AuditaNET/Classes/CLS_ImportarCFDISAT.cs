@@ -126,13 +126,14 @@ namespace AuditaNET.Classes
             
             ReadyTimer.Interval = 10000; //10 seg
             ReadyTimer.Start();
+            DateTime Limite = DateTime.Now.AddMilliseconds(ReadyTimer.Interval);
             Boolean ThereIs = true;
 
             while (ThereIs)
             {
                 try
                 {
-                    if (ExpiredTime)
+                    if (ExpiredTime || DateTime.Now >= Limite)
                     {
                         return "Por error del SAT, el archivo no se descargó.";
                     }
