@@ -44,9 +44,9 @@ namespace AuditaNET.Classes
                 }
                 else
                 {
-                    System.Windows.Forms.MessageBox.Show(string.Format("No se pudo obtener información",
+                    System.Windows.Forms.MessageBox.Show("No se pudo obtener información", string.Empty,
                                     System.Windows.Forms.MessageBoxButtons.OK,
-                                    System.Windows.Forms.MessageBoxIcon.Information));
+                                    System.Windows.Forms.MessageBoxIcon.Information);
                 }
             }
             catch (Exception ex)
