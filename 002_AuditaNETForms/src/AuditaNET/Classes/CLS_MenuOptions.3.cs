@@ -344,7 +344,8 @@ namespace AuditaNET.Classes
             }
             catch (Exception ev)
             {
-                System.Console.WriteLine(ev.Message);
+                MessageBox.Show(string.Format("ChangeConfig99Connection:{0}", ev.Message));
+                System.Environment.Exit(0);
             }
         }
 
