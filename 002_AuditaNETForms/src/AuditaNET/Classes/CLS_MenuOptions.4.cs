@@ -224,6 +224,7 @@ namespace AuditaNET.Classes
             // The importer window is hidden and this call blocks until it exits, so the menu
             // action does not return while the import is still running.
             v_Process.WaitForExit();
+            v_Process.Dispose();
         }
 
         private void performImportTXT(string Sucursal = null)
@@ -239,6 +240,7 @@ namespace AuditaNET.Classes
             v_Process.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
             v_Process.Start();
             v_Process.WaitForExit();
+            v_Process.Dispose();
         }
 
         /// <summary>
