@@ -110,7 +110,7 @@ namespace AuditaNET.Classes
             }
             catch (Exception ex)
             {
-                MessageBox.Show("error" , "", MessageBoxButtons.OK);
+                MessageBox.Show(string.Format("ExecuteProjectSwitchForm:{0}", ex.Message), "", MessageBoxButtons.OK);
             }
         }
 
@@ -585,7 +585,7 @@ namespace AuditaNET.Classes
 
         private void performComprobantesImportadosConPagos(List<string> m_ParameterList)
         {
-            if (m_ParameterList != null)
+            if (m_ParameterList != null && m_ParameterList.Count > 0)
             {
                 xANC250010 frm = new xANC250010();
                 // Only "1" and "0" select a satellite. Any other value leaves the form's default.
@@ -821,6 +821,11 @@ namespace AuditaNET.Classes
                     Guardata_Entities.CLS_gMaestraInfo gMaestraInfo = new Guardata_Entities.CLS_gMaestraInfo();
                     // The XML is then loaded by the record's UUID, not by the numeric id.
                     gMaestraInfo = _bal.GetEntityObjects(Convert.ToInt32(ID));
+                    if (gMaestraInfo == null)
+                    {
+                        MessageBox.Show("XML no encontrado. Favor de intentar la descarga de comprobantes", "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                        return;
+                    }
                     gMaestraInfo.XML = _bal.GetGenericXML(gMaestraInfo.uuid);
 
                     if (string.IsNullOrEmpty(gMaestraInfo.XML) || string.Compare(gMaestraInfo.XML.Trim(), string.Empty, true) == 0)
