@@ -222,7 +222,7 @@ namespace AuditaNET.Classes
                                         // A failed XML read or write does not stop the loop. The
                                         // message is kept and raised after all UUIDs have been
                                         // processed, so the success message is not shown.
-                                        errorLogs = string.Format("La factura con UUID [{0}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT. {1}", gMaestraInfo.uuid, ex.Message);
+                                        errorLogs += string.Format("La factura con UUID [{0}] no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. Favor de revisar en el portal de contribuyente del SAT. {1}", gMaestraInfo.uuid, ex.Message) + Environment.NewLine;
                                     }
                                 }
                             }
@@ -295,6 +295,12 @@ namespace AuditaNET.Classes
                         {
                             for (int i = 0; i < m_UUID.Length; i++)
                             {
+                                //Remove SessionID associated of UUID
+                                if (m_UUID[i].Length > 36)
+                                {
+                                    m_UUID[i] = Regex.Replace(m_UUID[i], "-[0-9]{1,5}$", "");
+                                }
+
                                 var m_TaxpayerFieldNames = new CLS_gMaestraSATFieldNames();
                                 // The report template is chosen from the origin of the first UUID,
                                 // and that template is used for every UUID in the list.
@@ -319,6 +325,10 @@ namespace AuditaNET.Classes
                                 // The record for the current UUID supplies the report parameter
                                 // and the output file name.
                                 v_gMaestraInfo = l_gMaestraSAT_BAL.GetEntityObjectsByUUID(m_UUID[i], m_TaxpayerFieldNames);
+                                if (v_gMaestraInfo == null)
+                                {
+                                    throw new Exception("El comprobante relacionado no está importado");
+                                }
 
                                 var v_FileName = string.Format("{0}.PDF", l_gMaestraSAT_BAL.GetMaestraOutputFileName(v_gMaestraInfo, m_Format));
                                 var MergeFileName = Path.Combine(PdfString, v_FileName);
@@ -355,8 +365,9 @@ namespace AuditaNET.Classes
                     }
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
             }
         }
 
@@ -378,7 +389,7 @@ namespace AuditaNET.Classes
                     v_Form.ShowDialog();
                 }
             }
-            catch (Exception) { }
+            catch (Exception ex) { MessageBox.Show(ex.Message); }
         }
 
         /// <summary>
