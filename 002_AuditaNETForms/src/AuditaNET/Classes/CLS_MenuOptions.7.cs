@@ -125,8 +125,8 @@ namespace AuditaNET.Classes
 		private void PerformLnFull() {
 			try {
 				var dlg2 = new FolderBrowserDialog();
-				// Cancelling the dialog leaves SelectedPath empty, so no files are written, yet
-				// "Proceso Completado" is still shown.
+				// Cancelling the dialog leaves SelectedPath empty, so no files are written and
+				// "Proceso Completado" is not shown.
 				dlg2.ShowDialog();
 
 				string path = dlg2.SelectedPath;
@@ -165,8 +165,8 @@ namespace AuditaNET.Classes
 					}
 					// end foreach
 					System.IO.File.WriteAllText(path + @"\Art69B.csv", sb2.ToString());
+					MessageBox.Show("Proceso Completado", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
 				}
-				MessageBox.Show("Proceso Completado", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
 			} catch (Exception e) {
 				// Rethrowing with only the message drops the inner exception and its stack trace.
 				throw new Exception("PerformLnFull: " + e.Message);
@@ -225,11 +225,10 @@ namespace AuditaNET.Classes
 						m_Splash.SetWaitFormDescription("Obteniendo información...");
 						var _Art69Bal = new CLS_Articulo69BAL();
 						m_Splash.SetWaitFormDescription("Enviando Correo");
-						// With more than one parameter, indexes 1 to 3 are all read, so exactly
-						// two or three parameters throw ArgumentOutOfRangeException, caught below
-						// and shown as an error.
+						// With more than one parameter, indexes 1 to 3 are read, and any of
+						// indexes 2 and 3 that is missing defaults to "1".
 						if (m_ParameterList.Count > 1) {
-							_Art69Bal.SendEmailResult(m_ParameterList[1].ToString(), m_ParameterList[2].ToString(), m_ParameterList[3].ToString());
+							_Art69Bal.SendEmailResult(m_ParameterList[1].ToString(), m_ParameterList.Count > 2 ? m_ParameterList[2].ToString() : "1", m_ParameterList.Count > 3 ? m_ParameterList[3].ToString() : "1");
 						} else {
 							// With only the selector given, the three options default to "1".
 							_Art69Bal.SendEmailResult("1", "1", "1");
@@ -240,7 +239,7 @@ namespace AuditaNET.Classes
 						var _Art69B_Bal = new CLS_Articulo69B_BAL();
 						m_Splash.SetWaitFormDescription("Enviando Correo");
 						if (m_ParameterList.Count > 1) {
-							_Art69B_Bal.SendEmailResult(m_ParameterList[1].ToString(), m_ParameterList[2].ToString(), m_ParameterList[3].ToString());
+							_Art69B_Bal.SendEmailResult(m_ParameterList[1].ToString(), m_ParameterList.Count > 2 ? m_ParameterList[2].ToString() : "1", m_ParameterList.Count > 3 ? m_ParameterList[3].ToString() : "1");
 						} else {
 							_Art69B_Bal.SendEmailResult("1", "1", "1");
 						}
@@ -334,6 +333,7 @@ namespace AuditaNET.Classes
 							}
 						}
 					}
+					loginSAT.Dispose();
 					//inicia session, primera validación
 					if (!flag && m_Attempt == 3) {
 						throw new Exception("No se pudo iniciar sesión en SAT");
@@ -540,6 +540,7 @@ namespace AuditaNET.Classes
 				frmAddImport.solicitud = m_solicitudInfo;
 				frmAddImport.AutoStart = selectedAll;
 				frmAddImport.ShowDialog();
+				frmAddImport.Dispose();
 			} catch (Exception e) {
 				throw new Exception("PerformImportXMLManual: " + e.Message);
 			}
@@ -631,9 +632,12 @@ namespace AuditaNET.Classes
 				_Parameters.Add(_Ids);
 				CLS_Report _Report1 = new CLS_Report();
 				_Report1.connectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
-				_Report1.PerformReport(_Report.Id, _Parameters,0);
-				// Runs only if the report did not throw; on failure the QR code row stays.
-				qrService.DeleteQRCode(IdMaeterSat, _Ids);
+				try {
+					_Report1.PerformReport(_Report.Id, _Parameters,0);
+				} finally {
+					// Runs whether or not the report throws, so the QR code row never stays.
+					qrService.DeleteQRCode(IdMaeterSat, _Ids);
+				}
 			}
 			catch (Exception Ex) {
 				MessageBox.Show(Ex.Message + Environment.NewLine + Ex.StackTrace,
