@@ -410,8 +410,14 @@ namespace AuditaNET.Classes
             try
             {
                 IsAuto = true;
+                if (HideSATWebBrowser != null)
+                {
+                    HideSATWebBrowser.DocumentCompleted -= SATWebBrowser_DocumentCompleted;
+                    HideSATWebBrowser.Dispose();
+                }
                 HideSATWebBrowser = new WebBrowser();
                 HideSATWebBrowser.DocumentCompleted += SATWebBrowser_DocumentCompleted;
+                HideSATWebBrowser.ScriptErrorsSuppressed = true;
                 if (IsAuto)
                 {
                     MessageToSplash("Por favor espere un momento...", "Obteniendo FIEL");
@@ -807,14 +813,15 @@ namespace AuditaNET.Classes
                                 }
                             }
 
-                            foreach (var item in currentFilesDownload)
+                            foreach (var item in currentFilesDownload ?? new List<int>())
                             {
                                 if (TipoArchivo[item] == "Todos" || (TipoArchivo[item].Contains(Convert.ToString(NewRow[3]))))
                                 {
                                     dt.Rows.Add(NewRow);
+                                    break;
                                 }
                             }
-                            progress = (cols.Count * 100) / number;
+                            progress = (++number * 100) / cols.Count;
                         }
                         catch (ConstraintException) { }
                     }
@@ -957,7 +964,7 @@ namespace AuditaNET.Classes
                     Process_tep = ProcessStep.Import;
                     var Zipdirectory = System.IO.Path.Combine(_GeneralConfig_Entity.DownloadZipPath, "Contabilidad");
                     var zippath = System.IO.Path.Combine(Zipdirectory, item["NombreArchivo"].ToString());
-                    if (!IsInsideFolder(Zipdirectory, zippath))
+                    if (!IsInsideFolder(Zipdirectory, zippath) || !System.IO.File.Exists(zippath))
                     {
                         _counter++;
                         continue;
