@@ -604,6 +604,8 @@ namespace AuditaNET.Classes
                 while (true)
                 {
                     DoEvents();
+                    if (TimeOutExpired)
+                        throw new Exception("No se habilitó la búsqueda por fecha en el tiempo de espera");
                     HtmlElement element = SATWebBrowser.Document.GetElementById(ControlNamesSAT.Invoice.RFCCtrl);
                     if (element != null && !string.Equals(element.GetAttribute("disabled"), "disabled"))
                         break;
@@ -618,6 +620,8 @@ namespace AuditaNET.Classes
                 while (true)
                 {
                     DoEvents();
+                    if (TimeOutExpired)
+                        throw new Exception("No se habilitó la búsqueda por fecha en el tiempo de espera");
                     HtmlElement element = SATWebBrowser.Document.GetElementById(ControlNamesSAT.Received.RFCCtrl);
                     if (element != null && !string.Equals(element.GetAttribute("disabled"), "disabled"))
                         break;
@@ -696,13 +700,13 @@ namespace AuditaNET.Classes
 
                     CountAux++;
                     NextRankInvoice();
-                    if (CountAux == 250)
+                    if (CountAux == 250 || ExpiredNumClickSearch)
                         break;
                 }
 
                 // Processed rows are removed before the reload so that AllRanks holds only pending
                 // ranges. Rank ids keep growing through RankCount, so they stay unique.
-                if (CountAux == 250)
+                if (CountAux == 250 && !ExpiredNumClickSearch)
                 {
                     ExpiredNumClickSearch = true;
                     ClearRanksProcessed(CFDIType.Invoice);
@@ -780,8 +784,13 @@ namespace AuditaNET.Classes
                     if (string.Equals(UpdateProgress.Style, "display: none;"))
                     {
                         HtmlElement ResultsIsShowing = SATWebBrowser.Document.GetElementById(ControlNamesSAT.Invoice.SiResultCtrl);
-                        if (string.Equals(ResultsIsShowing.Style, "display: inline;"))
+                        if (ResultsIsShowing != null && string.Equals(ResultsIsShowing.Style, "display: inline;"))
                         {
+                            break;
+                        }
+                        if (string.Equals(NoResultsIsShowing.Style, "text-align: center; display: inline;"))
+                        {
+                            NoResults = true;
                             break;
                         }
                         if (CountWait > 100000)
@@ -973,12 +982,12 @@ namespace AuditaNET.Classes
 
                     CountAux++;
                     NextRankReceived();
-                    if (CountAux == 250)
+                    if (CountAux == 250 || ExpiredNumClickSearchReceived)
                         break;
                 }
 
 
-                if (CountAux == 250)
+                if (CountAux == 250 && !ExpiredNumClickSearchReceived)
                 {
                     ExpiredNumClickSearchReceived = true;
                     ClearRanksProcessed(CFDIType.Received);
@@ -1668,9 +1677,9 @@ namespace AuditaNET.Classes
                     else if (i == Days.Days && FinDay < fin)
                     {
                         // The final partial month runs from just after the last closed month to
-                        // the range end. When the range lies within one day, it starts at FinDay
+                        // the range end. When no month was closed, it starts at the range start
                         // itself.
-                        Months.Rows.Add(new object[] { Days.Days == 0 ? FinDay : FinDay.AddSeconds(1), fin });
+                        Months.Rows.Add(new object[] { FinDay == ini ? FinDay : FinDay.AddSeconds(1), fin });
                     }
                     LastIndex++;
                     IniDay = IniDay.AddDays(1);
