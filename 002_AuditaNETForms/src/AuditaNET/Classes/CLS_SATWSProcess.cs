@@ -153,7 +153,7 @@ namespace AuditaNET.Classes
             {
                 AuditaNET.SolicitaDescargaService.RespuestaSolicitudDescMasTercero result = null;
 
-                if (responseLorvavex != null && responseLorvavex.RequestXml != null)
+                if (responseLorvavex != null && responseLorvavex.ResponseXml != null)
                 {
                     // The path is Envelope/Body/SolicitaDescargaResponse/SolicitaDescargaResult,
                     // and the last name is an attribute on that result element, not a child
@@ -298,13 +298,13 @@ namespace AuditaNET.Classes
                 /******************************************************/
                 spWs.AppendLine(string.Format("<Signature xmlns=\"http://www.w3.org/2000/09/xmldsig#\">"));
                 spWs.AppendLine(string.Format("<SignedInfo>"));
-                spWs.AppendLine(string.Format("<CanonicalizationMethod Algorithm=\"http://www.w3.org/TR/2001/REC-xml-c14n20010315\"/>"));
+                spWs.AppendLine(string.Format("<CanonicalizationMethod Algorithm=\"http://www.w3.org/TR/2001/REC-xml-c14n-20010315\"/>"));
                 spWs.AppendLine(string.Format("<SignatureMethod Algorithm=\"http://www.w3.org/2000/09/xmldsig#rsa-sha1\"/>"));
                 spWs.AppendLine(string.Format("<Reference URI=\"\">"));
                 spWs.AppendLine(string.Format("<Transforms>"));
-                spWs.AppendLine(string.Format("Transform Algorithm=\"http://www.w3.org/2000/09/xmldsig#envelopedsignature\"/"));
+                spWs.AppendLine(string.Format("<Transform Algorithm=\"http://www.w3.org/2000/09/xmldsig#enveloped-signature\"/>"));
                 spWs.AppendLine(string.Format("</Transforms>"));
-                spWs.AppendLine(string.Format("DigestMethod Algorithm=\"http://www.w3.org/2000/09/xmldsig#sha1\"/>"));
+                spWs.AppendLine(string.Format("<DigestMethod Algorithm=\"http://www.w3.org/2000/09/xmldsig#sha1\"/>"));
                 spWs.AppendLine(string.Format("<DigestValue>{0}</DigestValue>", encodedSignedInfoDigestValue));
                 spWs.AppendLine(string.Format("</Reference>"));
                 spWs.AppendLine(string.Format("</SignedInfo>"));
@@ -657,6 +657,8 @@ namespace AuditaNET.Classes
 
                                 Stream ZipFileStream;
                                 RespuestaDescargaMasivaTerceros TResult = service.Descargar(PeticionDescarga, out ZipFileStream);
+                                using (ZipFileStream)
+                                {
                                 // Each package message ends with "|" and a newline, so several
                                 // failures appended to ErrorMssgOutput stay on separate lines.
                                 if (TResult == null) throw new Exception(string.Format("No se pudo obtener respuesta del IdPaquete {0}|{1}", iPaquete.IdPaquete,Environment.NewLine));
@@ -669,9 +671,11 @@ namespace AuditaNET.Classes
                                 string iFilePath = string.Format(@"{0}\{1}", iPathDescarga, iNameFile);
                                 // File.Create overwrites an existing zip with the same package id,
                                 // so a repeated download replaces the earlier file.
-                                FileStream outputFileStream = File.Create(iFilePath);
-                                ZipFileStream.CopyTo(outputFileStream);
-                                outputFileStream.Close();
+                                using (FileStream outputFileStream = File.Create(iFilePath))
+                                {
+                                    ZipFileStream.CopyTo(outputFileStream);
+                                    outputFileStream.Close();
+                                }
                                 /*****************************************************************************************/
                                 _Result.Add(new CLS_DescargaInfo()
                                 {
@@ -689,6 +693,7 @@ namespace AuditaNET.Classes
                                     ,
                                     RutaZip = iFilePath
                                 });
+                                }
                             }
                             // Lets the form handle pending messages between packages. Any UI event
                             // handled here runs while this loop is still in progress.
@@ -747,15 +752,19 @@ namespace AuditaNET.Classes
 
                             Stream ZipFileStream;
                             RespuestaDescargaMasivaTerceros TResult = service.Descargar(PeticionDescarga, out ZipFileStream);
+                            using (ZipFileStream)
+                            {
                             if (TResult == null) throw new Exception(string.Format("No se pudo obtener respuesta del IdPaquete {0}|{1}", iPaquete.IdPaquete, Environment.NewLine));
                             if (ZipFileStream == null) throw new Exception(string.Format("No se pudo obtener el archivo zip del IdPaquete {0}|{1}", iPaquete.IdPaquete, Environment.NewLine));
                             if (TResult.CodEstatus != "5000") throw new Exception(string.Format("No se pudo obtener el IdPaquete {0}.{3} CodEstatus:{1} {3} Mensaje:{2}| {3}", iPaquete.IdPaquete, TResult.CodEstatus, TResult.Mensaje, Environment.NewLine));
                             /*****************************************************************************************/
                             string iNameFile = string.Format("{0}.zip", iPaquete.IdPaquete);
                             string iFilePath = string.Format(@"{0}\{1}", iPathDescarga, iNameFile);
-                            FileStream outputFileStream = File.Create(iFilePath);
-                            ZipFileStream.CopyTo(outputFileStream);
-                            outputFileStream.Close();
+                            using (FileStream outputFileStream = File.Create(iFilePath))
+                            {
+                                ZipFileStream.CopyTo(outputFileStream);
+                                outputFileStream.Close();
+                            }
                             /*****************************************************************************************/
                             _Result = new CLS_DescargaInfo()
                             {
@@ -773,6 +782,7 @@ namespace AuditaNET.Classes
                                 ,
                                 RutaZip = iFilePath
                             };
+                            }
                         }
                         Application.DoEvents();
                     }
