@@ -106,9 +106,9 @@ namespace AuditaNET.Forms.Certificados
                         }
 
                 // The button is only ever enabled here, never disabled, so it stays enabled until
-                // a date update runs. It is set from the background thread.
+                // a date update runs. It is set on the UI thread.
                 if (registrosFecha)
-                    barButtonItem2.Enabled = true;
+                    Invoke((MethodInvoker)(() => barButtonItem2.Enabled = true));
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "REFRESHSOURCE", TableValue = Tabla });
 
@@ -162,33 +162,38 @@ namespace AuditaNET.Forms.Certificados
                 byte[] FileDataCER = Attachmentbal.GetFileData(Infobook.Id, "E", InfoFIEL.Id, "RutaCertificado");
                 // The certificate and key are written under their stored file names, so an
                 // existing file with the same name in Temp is overwritten.
-                System.IO.File.WriteAllBytes(System.IO.Path.Combine(TempFile, FileNameCer), FileDataCER);
+                try
+                {
+                    System.IO.File.WriteAllBytes(System.IO.Path.Combine(TempFile, FileNameCer), FileDataCER);
 
-                byte[] FileDataKey = Attachmentbal.GetFileData(Infobook.Id, "E", InfoFIEL.Id, "RutaKey");
-                System.IO.File.WriteAllBytes(System.IO.Path.Combine(TempFile, FileNameKey), FileDataKey);
+                    byte[] FileDataKey = Attachmentbal.GetFileData(Infobook.Id, "E", InfoFIEL.Id, "RutaKey");
+                    System.IO.File.WriteAllBytes(System.IO.Path.Combine(TempFile, FileNameKey), FileDataKey);
 
-                CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWSPLASH", MssgGral = "Guardando fechas de vigencia Fiel" });
-                // The validity period is read from the two temporary files together with the
-                // stored private-key password. Both files must already be on disk before this
-                // call.
-                InfoFIELVigenciaNotoficar = new CLS_FielTemporal_BAL().GetFIELInfoByTempFile(InfoFIEL.Id, System.IO.Path.Combine(TempFile, FileNameCer), System.IO.Path.Combine(TempFile, FileNameKey), InfoFIEL.ClavePrivada);
-                InfoFIEL.ValidoDe = InfoFIELVigenciaNotoficar.ValidoDe;
-                InfoFIEL.ValidoHasta = InfoFIELVigenciaNotoficar.ValidoHasta;
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWSPLASH", MssgGral = "Guardando fechas de vigencia Fiel" });
+                    // The validity period is read from the two temporary files together with the
+                    // stored private-key password. Both files must already be on disk before this
+                    // call.
+                    InfoFIELVigenciaNotoficar = new CLS_FielTemporal_BAL().GetFIELInfoByTempFile(InfoFIEL.Id, System.IO.Path.Combine(TempFile, FileNameCer), System.IO.Path.Combine(TempFile, FileNameKey), InfoFIEL.ClavePrivada);
+                    InfoFIEL.ValidoDe = InfoFIELVigenciaNotoficar.ValidoDe;
+                    InfoFIEL.ValidoHasta = InfoFIELVigenciaNotoficar.ValidoHasta;
 
-                // Only ValidoDe and ValidoHasta are copied from the file-derived record. Every
-                // other field saved comes from the record loaded by GetFIELInfo.
-                FielTemporalBal.Save(InfoFIEL);
-
-                // Elimino los archivos temporales
-                System.IO.File.Delete(System.IO.Path.Combine(TempFile, FileNameKey));
-                System.IO.File.Delete(System.IO.Path.Combine(TempFile, FileNameCer));
+                    // Only ValidoDe and ValidoHasta are copied from the file-derived record. Every
+                    // other field saved comes from the record loaded by GetFIELInfo.
+                    FielTemporalBal.Save(InfoFIEL);
+                }
+                finally
+                {
+                    // Elimino los archivos temporales
+                    System.IO.File.Delete(System.IO.Path.Combine(TempFile, FileNameKey));
+                    System.IO.File.Delete(System.IO.Path.Combine(TempFile, FileNameCer));
+                }
 
                 // The grid is reloaded from the data source so that the saved dates appear without
                 // reopening the form.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "REFRESHSOURCE", TableValue = Fielbal.GetData() });
-                // This runs on the background thread, so the button is disabled from outside the
+                // This runs on the background thread, so the button is disabled through the
                 // UI thread.
-                barButtonItem2.Enabled = false;
+                Invoke((MethodInvoker)(() => barButtonItem2.Enabled = false));
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
             }
             catch (Exception ex)
