@@ -159,6 +159,11 @@ namespace AuditaNET.Forms.Certificados
                         InfoTemp.RFC = InfoCom.Rfc;
                         balFiel.Save(InfoTemp);
                     }
+                    else
+                    {
+                        this.CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", MssgError = "UploadFiel: No fue posible cargar los archivos FIEL" });
+                        return;
+                    }
 
                     //SPLASH Finaliza
                     this.CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
