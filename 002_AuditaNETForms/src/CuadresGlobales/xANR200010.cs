@@ -117,7 +117,7 @@ namespace AuditaNET.Forms.CuadresGlobales
 				// The source row is found again by percentage, month and company, because the
 				// metadata flag is not a pivot field. Single quotes are doubled to escape them in
 				// DataTable expression syntax, so a name like O'Neil still matches.
-				DataRow[] drDatos = this.dtResult.Select($"PORCENTAJE = {valorPorcentaje} AND MES = '{Mes.Replace("'", "''")}' AND PROYECTO = '{NombreEmpresa.Replace("'", "''")}'");
+				DataRow[] drDatos = this.dtResult.Select($"PORCENTAJE = {valorPorcentaje.ToString(System.Globalization.CultureInfo.InvariantCulture)} AND MES = '{Mes.Replace("'", "''")}' AND PROYECTO = '{NombreEmpresa.Replace("'", "''")}'");
 				// When no row matches, the flag stays false, so a cell at 1 is painted as
 				// incomplete.
 				bool Complete = false;
@@ -420,6 +420,7 @@ namespace AuditaNET.Forms.CuadresGlobales
 								// closed.
 								xANP200010 frmP200010 = new xANP200010() { dtComprobantes = e.Response.TableValue, Complete = e.Response.BoolValue, Mensaje = e.Response.MssgGral };
 								frmP200010.ShowDialog();
+								frmP200010.Dispose();
 								break;
 							}
 						case "SETDATASOURCE":
