@@ -1004,7 +1004,7 @@ namespace AuditaNET.Forms.Dalnolio
             // NoDocumentoGeneral
             // 
             this.NoDocumentoGeneral.Caption = "NUMEROS_DOCUMENTOS";
-            this.NoDocumentoGeneral.FieldName = "NUMEROS_DOCUMENTOS";
+            this.NoDocumentoGeneral.FieldName = "NUMERO_DOCUMENTOS";
             this.NoDocumentoGeneral.Name = "NoDocumentoGeneral";
             this.NoDocumentoGeneral.Visible = true;
             this.NoDocumentoGeneral.VisibleIndex = 6;
