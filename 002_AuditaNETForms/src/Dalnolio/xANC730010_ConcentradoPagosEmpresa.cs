@@ -125,8 +125,8 @@ namespace AuditaNET.Forms.Dalnolio
                 CallBack.GralCallBack += new EventHandler<CLS_BackgroundResponse>(CallBack_GralCallBack);
                 // EditValue is turned into text and passed on as the range. The designer starts
                 // both dates as null, and Load sets them to today.
-                FhaIni = dateEdit1.EditValue.ToString();
-                FhaFin = dateEdit2.EditValue.ToString();
+                FhaIni = Convert.ToString(dateEdit1.EditValue);
+                FhaFin = Convert.ToString(dateEdit2.EditValue);
                 if (FhaIni == "" || FhaFin == "")
                 {
                     MessageBox.Show("Las fechas no pueden estar vacias");
@@ -161,7 +161,7 @@ namespace AuditaNET.Forms.Dalnolio
         }
         /// <summary>
         /// CallBack is created only by the search buttons. Before any search this line throws, and
-        /// the empty catch swallows it.
+        /// the catch swallows it.
         /// </summary>
         private void barButtonItem2_ItemClick(object sender, ItemClickEventArgs e)
         {
@@ -182,16 +182,24 @@ namespace AuditaNET.Forms.Dalnolio
                 }
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
             }
-            catch (Exception) { }
+            catch (Exception ex)
+            {
+                if (CallBack != null)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
+                    MessageBox.Show(ex.Message);
+                }
+            }
 
         }
         /// <summary>
-        /// This method relies on CallBack created by an earlier search. It has no try block, unlike
-        /// the export handler.
+        /// This method uses CallBack created by an earlier search, when there is one. It has no try
+        /// block, unlike the export handler.
         /// </summary>
         private void barButtonItem1_ItemClick(object sender, ItemClickEventArgs e)
         {
-            CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWLOADING" });
+            if (CallBack != null)
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWLOADING" });
             switch (TabControl.SelectedTabPageIndex)
             {
                 case 0:
@@ -204,11 +212,13 @@ namespace AuditaNET.Forms.Dalnolio
                     pivotGridControl3.ExpandAll();
                     break;
             }
-            CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
+            if (CallBack != null)
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
         }
         private void CollapseBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
-            CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWLOADING" });
+            if (CallBack != null)
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWLOADING" });
             switch (TabControl.SelectedTabPageIndex)
             {
                 case 0:
@@ -221,7 +231,8 @@ namespace AuditaNET.Forms.Dalnolio
                     pivotGridControl3.CollapseAll();
                     break;
             }
-            CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
+            if (CallBack != null)
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
         }
         /// <summary>
         /// The export runs through CallBack. ExportToExcel marshals back to the UI thread for the
@@ -780,7 +791,7 @@ namespace AuditaNET.Forms.Dalnolio
                             // Only the copies sent to the database are cleaned. A month with no
                             // imported amount gives 0 / 0 = NaN in the percentage columns, and NaN
                             // is stored as 0 here. The tables bound to the grids keep NaN.
-                            if (Estatus.existConsolidado())
+                            if (Ejecutivo && Estatus.existConsolidado())
                             {
                                 DataTable dtemp = dtConcentradoEjecutivo.Copy();
                                 DataTable dta = dtConcentradoEjecutiboGeneral.Copy();
@@ -1007,6 +1018,11 @@ namespace AuditaNET.Forms.Dalnolio
                                     {
                                         this.ExportToExceltoPdf(saveFileDialog.FileName, this.gridView1, this.gridControl1, false);
                                     }
+                                    else
+                                    {
+                                        this.bEnableEvents = true;
+                                        this.Cursor = Cursors.Default;
+                                    }
                                 }
                             }
                         }
@@ -1025,6 +1041,11 @@ namespace AuditaNET.Forms.Dalnolio
                                     {
                                         this.ExportToExceltoPdf(saveFileDialog.FileName, this.gridView2, this.gridControl2, false);
                                     }
+                                    else
+                                    {
+                                        this.bEnableEvents = true;
+                                        this.Cursor = Cursors.Default;
+                                    }
                                 }
                             }
                         }
@@ -1042,6 +1063,11 @@ namespace AuditaNET.Forms.Dalnolio
                                     if (saveFileDialog.ShowDialog() != DialogResult.Cancel)
                                     {
                                         this.ExportToExceltoPdf(saveFileDialog.FileName, this.gridView3, this.gridControl3, false);
+                                    }
+                                    else
+                                    {
+                                        this.bEnableEvents = true;
+                                        this.Cursor = Cursors.Default;
                                     }
                                 }
                             }
