@@ -63,12 +63,11 @@ namespace AuditaNET.Forms.Dalnolio
             Thread _Thread1 = new Thread(delegate ()
             {
                 LoadInitConfig();
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
             });
 
             CallBack.RunMethod(_Thread1);
-            // FINISHED is fired right after the thread is started, so it can arrive before the
-            // load has finished.
-            CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
+            // FINISHED is fired by the worker thread once the load has finished.
         }
 
         private void SaveButton_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
@@ -79,11 +78,15 @@ namespace AuditaNET.Forms.Dalnolio
             var xmlDoc = new XmlDocument();
 
             string texto = GenerarXML();
+            if (string.IsNullOrEmpty(texto))
+            {
+                MessageBox.Show("No se pudo generar la configuracion", "Guardar", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
+            }
             // This strips the whitespace between tags so the saved file is a single compact line.
             texto = Regex.Replace(texto, @">\s+<", "><");
 
-            // The file is rewritten in full on every save. If GenerarXML failed and returned an
-            // empty string, the file ends up empty.
+            // The file is rewritten in full on every save.
             StreamWriter s = new StreamWriter(System.IO.Path.Combine(Path, "EmpresasProyectosConfig.xml"));
             s.Write(texto);
             s.Close();
@@ -99,10 +102,10 @@ namespace AuditaNET.Forms.Dalnolio
             Thread _Thread1 = new Thread(delegate ()
             {
                 LoadProjectFromLORVAVEX();
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
             });
 
             CallBack.RunMethod(_Thread1);
-            CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
         }
 
         #endregion
@@ -159,14 +162,14 @@ namespace AuditaNET.Forms.Dalnolio
                                 EbookBD = item[2].ToString();
                                 UserBD = item[3].ToString();
                                 EstuderBD = item[4].ToString();
-                                ClaveProyecto = item[0].ToString();
+                                ClaveProyecto = item[5].ToString();
                             }
                             else
                             {
                                 EbookBD = item[3].ToString();
                                 UserBD = item[4].ToString();
                                 EstuderBD = item[5].ToString();
-                                ClaveProyecto = item[0].ToString();
+                                ClaveProyecto = item[6].ToString();
                             }
 
                     }
@@ -175,11 +178,11 @@ namespace AuditaNET.Forms.Dalnolio
                         // selected row writes Active="1" and an unselected row writes Active="0".
                         if (columnView.IsRowSelected(i))
                         {
-                            Result.AppendFormat("<Sucursal Id=\"{0}\" Proyecto=\"{1}\" Active=\"{2}\" EbookDatabase=\"{3}\" UserDatabase=\"{4}\" EstuderDatabase=\"{5}\" CveProyecto=\"{6}\" />{7}", id_proyecto, ProyectoNombre, "1", EbookBD, UserBD, EstuderBD, ClaveProyecto, Environment.NewLine);
+                            Result.AppendFormat("<Sucursal Id=\"{0}\" Proyecto=\"{1}\" Active=\"{2}\" EbookDatabase=\"{3}\" UserDatabase=\"{4}\" EstuderDatabase=\"{5}\" CveProyecto=\"{6}\" />{7}", System.Security.SecurityElement.Escape(id_proyecto), System.Security.SecurityElement.Escape(ProyectoNombre), "1", System.Security.SecurityElement.Escape(EbookBD), System.Security.SecurityElement.Escape(UserBD), System.Security.SecurityElement.Escape(EstuderBD), System.Security.SecurityElement.Escape(ClaveProyecto), Environment.NewLine);
                         }
                         else
                         {
-                            Result.AppendFormat("<Sucursal Id=\"{0}\" Proyecto=\"{1}\" Active=\"{2}\" EbookDatabase=\"{3}\" UserDatabase=\"{4}\" EstuderDatabase=\"{5}\" CveProyecto=\"{6}\" />{7}", id_proyecto, ProyectoNombre, "0", EbookBD, UserBD, EstuderBD, ClaveProyecto, Environment.NewLine);
+                            Result.AppendFormat("<Sucursal Id=\"{0}\" Proyecto=\"{1}\" Active=\"{2}\" EbookDatabase=\"{3}\" UserDatabase=\"{4}\" EstuderDatabase=\"{5}\" CveProyecto=\"{6}\" />{7}", System.Security.SecurityElement.Escape(id_proyecto), System.Security.SecurityElement.Escape(ProyectoNombre), "0", System.Security.SecurityElement.Escape(EbookBD), System.Security.SecurityElement.Escape(UserBD), System.Security.SecurityElement.Escape(EstuderBD), System.Security.SecurityElement.Escape(ClaveProyecto), Environment.NewLine);
                         }
     
                     }     
@@ -207,8 +210,8 @@ namespace AuditaNET.Forms.Dalnolio
 
 
             Path = System.IO.Path.Combine(Path, "EmpresasProyectosConfig.xml");
-            // A file that is present but not well formed makes XDocument.Parse throw on the worker
-            // thread.
+            // A file that is present but not well formed makes XDocument.Parse throw; the error is
+            // reported and loading stops.
             if (File.Exists(Path) && Path.ToUpper().Contains(".XML"))
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "BEGIN" });
@@ -216,7 +219,16 @@ namespace AuditaNET.Forms.Dalnolio
                 // Set before the table is built so that the SHOWPROYECTOS handler reselects rows
                 // using the saved Active values.
                 overwrite = true;
-                XDocument Doc = XDocument.Parse(File.ReadAllText(Path));
+                XDocument Doc;
+                try
+                {
+                    Doc = XDocument.Parse(File.ReadAllText(Path));
+                }
+                catch (XmlException ex)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", MssgError = $"LoadInitConfig: {ex.Message}" });
+                    return;
+                }
 
                 // Attributes that are missing come back as null from the string cast, and they are
                 // stored as null in the row.
@@ -265,7 +277,7 @@ namespace AuditaNET.Forms.Dalnolio
                     row["EBookBD"] = seg.EBookBD;
                     row["UserBD"] = seg.PasswordBD;
                     row["EstuderBD"] = seg.EstuderBD;
-                    row["ClaveProyecto"] = seg.Proyecto;
+                    row["ClaveProyecto"] = seg.ClaveProyecto;
                     Proyecto.Rows.Add(row);
 
                 }
