@@ -66,6 +66,8 @@ namespace AuditaNET.Forms.Dalnolio
 
         private void barButtonItem1_ItemClick(object sender, ItemClickEventArgs e)
         {
+            if (!bEnableEvents)
+                return;
             try
             {
                 // bEnableEvents is false while a load is running, so export is ignored until
@@ -107,6 +109,7 @@ namespace AuditaNET.Forms.Dalnolio
                 // is applied only when the painted cell's column is the one being evaluated.
                 string[] columnasRevision = { "CORREO", "FIELVigencia", "CSDVigencia", "AUDITANET", "GUARDATA", "ARTICULO69", "ARTICULO69B", "CANCELANET", "CONTANET", "PagosErpProveedor", "PagosErpCliente" };
                 string cell;
+                DateTime fechaCelda;
                 string estado = "Low";
                 foreach (string column in columnasRevision)
                 {
@@ -114,7 +117,8 @@ namespace AuditaNET.Forms.Dalnolio
                     // These placeholder texts are not dates. Passing them to RevisionEstado would
                     // make Convert.ToDateTime throw, so they are skipped and keep the default
                     // colours.
-                    if (cell != "MODULO SIN USO" && cell.Trim() != "" && cell.Trim() != "SIN SELLO DIGITAL" && cell.Trim() != "CONFIGURADO")
+                    if (cell != "MODULO SIN USO" && cell.Trim() != "" && cell.Trim() != "SIN SELLO DIGITAL" && cell.Trim() != "CONFIGURADO"
+                        && (column == "CORREO" || DateTime.TryParse(cell, out fechaCelda)))
                     {
                         estado = RevisionEstado(column,cell);
                         switch (estado)
@@ -335,10 +339,11 @@ namespace AuditaNET.Forms.Dalnolio
             }
             catch (Exception Ex)
             {
-                // No StepCustom is set, so the handler's switch matches no case. The splash and
-                // cursor are not reset here.
+                // The handler hides the splash and shows the message. The cursor is not reset
+                // here.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -393,6 +398,7 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -447,6 +453,7 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -501,6 +508,7 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -555,6 +563,7 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -609,6 +618,7 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -651,6 +661,7 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -692,6 +703,7 @@ namespace AuditaNET.Forms.Dalnolio
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
+                    StepCustom = "ERROR",
                     MssgError = string.Format("MostrarFormulario: {0}", Ex.Message)
                 });
             }
@@ -950,7 +962,7 @@ namespace AuditaNET.Forms.Dalnolio
                 {
                     if (dr["RFC"].ToString() == "")
                     {
-                        resultado = " No esta definido el RFC en la configuracion; ";
+                        resultado += " No esta definido el RFC en la configuracion; ";
                     }
                     if (dr["RAZONSOCIAL"].ToString() == "")
                     {
@@ -1164,8 +1176,9 @@ namespace AuditaNET.Forms.Dalnolio
             ProyectosGridView.Columns["BDNAME"].Visible = false;
             ProyectosGridView.Columns["BDNAME1"].Visible = false;
             ProyectosGridView.BestFitColumns();
-            // A handler is added on every call, so each reload adds one more subscription to
-            // MasterRowExpanded.
+            // The handler is removed before it is added, so each reload keeps a single
+            // subscription to MasterRowExpanded.
+            ProyectosGridView.MasterRowExpanded -= new CustomMasterRowEventHandler(Export1);
             ProyectosGridView.MasterRowExpanded += new CustomMasterRowEventHandler(Export1);
         }
 
