@@ -392,6 +392,7 @@ namespace AuditaNET.Forms.Dalnolio
                     }
                     catch (Exception)
                     {
+                        ErrorMessage += ErrorMessage.Length > 0 ? ", " + NameReports[i] : NameReports[i];
                     }
 
                     // Sent after each report, not once at the end, so the row's status shows the
