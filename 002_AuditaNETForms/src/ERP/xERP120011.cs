@@ -160,12 +160,14 @@ namespace AuditaNET.Forms.ERP
         }
         private void ExcelBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
+            bool guardTaken = false;
             try
             {
-                // bEnableEvents works as a re-entry guard. The finally block always sets it back
-                // to true, even when the export fails.
+                // bEnableEvents works as a re-entry guard. The finally block sets it back to true
+                // when this handler took it, even when the export fails.
                 if (this.bEnableEvents)
                 {
+                    guardTaken = true;
                     this.bEnableEvents = false;
                     this.Cursor = Cursors.WaitCursor;
                     using (var dialog = new SaveFileDialog())
@@ -184,7 +186,8 @@ namespace AuditaNET.Forms.ERP
             }
             finally
             {
-                this.bEnableEvents = true;
+                if (guardTaken)
+                    this.bEnableEvents = true;
                 this.Cursor = Cursors.Default;
             }
         }
@@ -525,7 +528,7 @@ namespace AuditaNET.Forms.ERP
             }
             catch (Exception ex)
             {
-                CallBack.FireEvent(new LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = String.Format("ImportData: {0}", ex.Message) });
+                CallBack.FireEvent(new LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo() { StepCustom = IsAutomatic ? "PROGRAMMESSAGE" : "ERROR", MssgGral = String.Format("ImportData: {0}", ex.Message), MssgError = String.Format("ImportData: {0}", ex.Message) });
             }
         }
 
@@ -646,7 +649,7 @@ namespace AuditaNET.Forms.ERP
 
                 CLS_PagosERP_BAL NoCRPPagosERPBAL = new CLS_PagosERP_BAL();
 
-                if (LoadPagosERP == null)
+                if (LoadPagosERP == null || LoadPagosERP.dtLayoutPagos == null || LoadPagosERP.dtLayoutPagos.Rows.Count == 0)
                 {
                     tipo = "P";
                 }
@@ -692,7 +695,7 @@ namespace AuditaNET.Forms.ERP
             {
                 // When the window runs interactively, the error is shown through the callback.
                 // When it runs unattended, the error is rethrown so the caller's handler reports
-                // it, and that handler then closes the window.
+                // it.
                 if (!IsAutomatic)
                 {
                     CallBack.FireEvent(new LORVAVEX.EVRERA.BackgroundTask.CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = String.Format("GenerateReportNoCRP: {0}", ex.Message) });
