@@ -18,6 +18,7 @@ namespace AuditaNET.Forms.ERP
     {
         private void NotificarbarButtonItem_ItemClick_1(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
+            if(!bEnableEvents) return;
             try
             {
                 if(bEnableEvents)
