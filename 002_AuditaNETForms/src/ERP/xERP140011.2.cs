@@ -188,14 +188,14 @@ namespace AuditaNET.Forms.ERP
 
         private void NotificarbarButtonItem_ItemClick_1(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
+            if (!bEnableEvents)
+                return;
+
             try
             {
                 // bEnableEvents works as a re-entrancy guard around this handler and the other
                 // actions. The finally block always restores it, so an exception cannot leave the
                 // form locked.
-                if (!bEnableEvents)
-                    return;
-                
                 bEnableEvents = false;
                 Cursor = Cursors.WaitCursor;
                 
@@ -306,13 +306,17 @@ namespace AuditaNET.Forms.ERP
                             int ftemporal = ReportegridView.Columns["EstatusPagoSAT"].VisibleIndex;
                             // The status column is moved to a fixed position for the export only.
                             // Its earlier index is restored afterwards, so the on-screen layout
-                            // stays the same. If the export throws, this restore line is skipped.
+                            // stays the same. The restore also runs if the export throws.
                             ReportegridView.Columns["EstatusPagoSAT"].VisibleIndex = 41;
                             
-                            
-                            ExportToExceltoPdf(saveFileDialog1.FileName, ReportegridView, ReportegridControl,false);
-
-                            ReportegridView.Columns["EstatusPagoSAT"].VisibleIndex = ftemporal;
+                            try
+                            {
+                                ExportToExceltoPdf(saveFileDialog1.FileName, ReportegridView, ReportegridControl,false);
+                            }
+                            finally
+                            {
+                                ReportegridView.Columns["EstatusPagoSAT"].VisibleIndex = ftemporal;
+                            }
                         }
                     }
                 }
