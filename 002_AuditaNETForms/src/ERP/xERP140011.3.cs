@@ -106,10 +106,12 @@ namespace AuditaNET.Forms.ERP {
         }
 
         private void ExcelDetalladobarButtonItem_ItemClick(object sender, ItemClickEventArgs e) {
+            bool bStarted = false;
             try {
                 // bEnableEvents guards against starting a second export while one is running. The
-                // finally block always resets it, including when the user cancels.
+                // finally block resets it whenever this handler set it, including when the user cancels.
                 if (bEnableEvents) {
+                    bStarted = true;
                     this.bEnableEvents = false;
                     this.Cursor = Cursors.WaitCursor;
                     if (ALLgridControl != null) {
@@ -127,8 +129,10 @@ namespace AuditaNET.Forms.ERP {
                 MessageBox.Show(string.Format("ExcelDetalladobarButtonItem_ItemClick: {0}", ec.Message), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
 
             } finally {
-                this.bEnableEvents = true;
-                this.Cursor = Cursors.Default;
+                if (bStarted) {
+                    this.bEnableEvents = true;
+                    this.Cursor = Cursors.Default;
+                }
             }
         }
 
@@ -515,7 +519,7 @@ namespace AuditaNET.Forms.ERP {
                         // row. If the grid is re-sorted or filtered while the work runs, the
                         // handle may point at a different row.
                         ReportegridView.SetRowCellValue(e.Response.IntValue, "Mensajes", e.Response.MssgGral);
-                        ReportegridView.SetRowCellValue(e.Response.IntValue, "Errores", e.Response.MssgDet);
+                        ReportegridView.SetRowCellValue(e.Response.IntValue, "ErroresPago", e.Response.MssgDet);
                         ReportegridView.SetRowCellValue(e.Response.IntValue, "DatosCorrectos", e.Response.StrValue);
                         // PagoConciliadoManual is derived from the new DatosCorrectos value: a
                         // result of "SI" marks the payment as manually reconciled, anything else
@@ -557,10 +561,11 @@ namespace AuditaNET.Forms.ERP {
                             MessageBox.Show(e.Response.MssgGral, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
                         break;
-                    // Unlike FINISHED, this branch does not restore the default cursor, so the
-                    // wait cursor set at BEGIN stays in place after an error.
+                    // Like FINISHED, this branch restores the default cursor, so the wait cursor
+                    // set at BEGIN does not stay in place after an error.
                     case "ERROR":
                         this.bEnableEvents = true;
+                        this.Cursor = Cursors.Default;
                         LoadingSplash.Hide();
                         MessageBox.Show(e.Response.MssgError, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         break;
