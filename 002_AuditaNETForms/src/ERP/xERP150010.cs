@@ -125,7 +125,10 @@ namespace AuditaNET.Forms.ERP
 
                     string FechaInicio = FIniciodateEdit.Text;
                     string FechaFinal = FfindateEdit.Text;
+                    bool eventosPrevios = bEnableEvents;
+                    bEnableEvents = false;
                     ResumenradioGroup.SelectedIndex = 3;
+                    bEnableEvents = eventosPrevios;
                     // The dates are copied into locals first so the worker thread never reads the
                     // editors. The search itself runs on a separate thread through CallBack.
                     CallBack.RunMethod(new Thread(() => { ProcessPagos(FechaInicio, FechaFinal); }));
@@ -353,6 +356,13 @@ namespace AuditaNET.Forms.ERP
 
                     dt.Dispose();
                 }
+                else
+                {
+                    CorrectoslabelControl.Text = "0";
+                    SoloSATlabelControl.Text = "0";
+                    SoloEmpresalabelControl.Text = "0";
+                    TodoslabelControl.Text = "0";
+                }
 
             }
             catch (Exception ex)
@@ -448,13 +458,12 @@ namespace AuditaNET.Forms.ERP
                     dtPagosSAT = PagosERP.CargarReportePagos(FechaInicio, FechaFin);
                 }
 
-                // Totals are only requested when there are rows, so an empty result keeps the
-                // previous counts.
+                // Totals are always requested, so an empty result resets the counts.
                 if (dtPagosSAT != null && dtPagosSAT.Rows.Count > 0)
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "LOADGRID", TableValue = dtPagosSAT });
-                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "GETTOTALS" });
                 }
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "GETTOTALS" });
             }
             catch (Exception ex)
             {
