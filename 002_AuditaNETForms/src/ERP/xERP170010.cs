@@ -73,7 +73,7 @@ namespace AuditaNET.Forms.ERP
                     {
                         BooksGridLookUpEdit.EditValue = BookNameToValidate;
                         BooksLayoutControlItem.Visibility = LayoutVisibility.Never;
-                        BookInfo = BookBAL.GetBook("PagosConciliados");
+                        BookInfo = BookBAL.GetBook(BookNameToValidate);
                         dtSchema = maestraBal.GetTableSchema(BookInfo.Name, "1");
                         dtSchemaDetails = maestraBal.GetTableSchema(BookInfo.Name, "2");
                     }
@@ -253,7 +253,7 @@ namespace AuditaNET.Forms.ERP
                         {
                             this.listOfIds.Add(numDock);
                         }
-                        dtExceptionsList.Rows.RemoveAt(handle);
+                        dtExceptionsList.Rows.Remove(this.ExceptionsGridView.GetDataRow(handle));
                     }
                 }
 
@@ -280,7 +280,6 @@ namespace AuditaNET.Forms.ERP
                         DataRow dr = ExceptionsGridView.GetDataRow(handle);
                         rowActive = handle;
                         ConditionalGridLookUpEdit.Text = getClaveCondicional(Convert.ToString(dr["Condicional"]));
-                        FieldComboBoxEdit.Text = dr["Campo"].ToString();
                         OperatorGridLookUpEdit.Text = getClaveOperador(Convert.ToString(dr["Operador"]));
                         TypeRadioGroup.EditValue = dr["Seccion"].ToString();
                         EstatuscheckEdit.Checked = dr["Estatus"].ToString() == "Activado" ? true : false;
@@ -293,6 +292,7 @@ namespace AuditaNET.Forms.ERP
 
 
                         BooksGridLookUpEdit.EditValue = dr["BookName"].ToString();
+                        FieldComboBoxEdit.Text = dr["Campo"].ToString();
 
                         if (multipleValor.Contains(Convert.ToString(this.OperatorGridLookUpEdit.EditValue)))
                         {
@@ -431,7 +431,7 @@ namespace AuditaNET.Forms.ERP
                             break;
                         case "System.Decimal":
                         case "System.Double":
-                        case "System.Integer":
+                        case "System.Int32":
                             {
                                 OperatorGridLookUpEdit.Properties.DataSource = dtOperators.Select("Tipo = 'Numerico' OR Tipo = 'General' ").CopyToDataTable();
                             }
@@ -514,9 +514,9 @@ namespace AuditaNET.Forms.ERP
                 ExceptionsGridControl.DataSource = dtExceptionsList;
                 ExceptionsGridView.RefreshData();
             }
-            catch 
+            catch (Exception ex)
             {
-
+                throw new Exception(string.Format("getData: {0}", ex.Message));
             }
         }
         private void borrarRegistros()
@@ -531,9 +531,9 @@ namespace AuditaNET.Forms.ERP
                     ExclusionesREPBAL.Borrar(this.listOfIds[i]);
                 }
             }
-            catch 
+            catch (Exception ex)
             {
-
+                throw new Exception(string.Format("borrarRegistros: {0}", ex.Message));
             }
         }
         private void ClearForm()
@@ -615,7 +615,7 @@ namespace AuditaNET.Forms.ERP
                         break;
                     case "System.Decimal":
                     case "System.Double":
-                    case "System.Integer":
+                    case "System.Int32":
 
                         string valorNumerico = row["Valor"].ToString();
                         if (!string.IsNullOrWhiteSpace(valorNumerico))
@@ -673,9 +673,13 @@ namespace AuditaNET.Forms.ERP
         }
         private string getLiteralValue(string operador, string valor)
         {
-            if (string.IsNullOrWhiteSpace(valor) || multipleValor.Contains(operador))
+            if (string.IsNullOrWhiteSpace(valor))
             {
                 return valor;
+            }
+            if (multipleValor.Contains(operador))
+            {
+                return string.Format("({0})", valor);
             }
             decimal numero;
             if (decimal.TryParse(valor, NumberStyles.Number, CultureInfo.InvariantCulture, out numero))
