@@ -254,7 +254,7 @@ namespace AuditaNET.Forms.FenreVik
                             }
                             bEnableEvents = true;
                             this.Cursor = Cursors.Default;
-                            FinalizoProceso = true;
+                            FinalizoProceso = false;
                             MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         }
                         finally {
@@ -263,7 +263,6 @@ namespace AuditaNET.Forms.FenreVik
                             }
                             bEnableEvents = true;
                             this.Cursor = Cursors.Default;
-                            FinalizoProceso = true;
                         }
                         #endregion "Fin de mandar a traer informacion de cancelados oracle"
                     }
