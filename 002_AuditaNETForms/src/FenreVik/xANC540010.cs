@@ -47,6 +47,7 @@ namespace AuditaNET.Forms.FenreVik
             {
                 MessageBox.Show("No se ha Configurado la Empresa", "Alerta", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 this.Close();
+                return;
             }
             /////////////////////////////////////////////
 
