@@ -40,8 +40,7 @@ namespace AuditaNET.Forms.Paper
         private string DireccionArchivo = string.Empty;
         private string DirectorioProcesados = string.Empty;
         /// <summary>
-        /// Progress counter for GuardarImportacion. It is never reset, so a second import in the
-        /// same form starts counting where the first one stopped.
+        /// Progress counter for GuardarImportacion. It is reset to 1 at the start of each import.
         /// </summary>
         int contador = 1;
 
@@ -157,13 +156,13 @@ namespace AuditaNET.Forms.Paper
                         }
                     }
 
-                    // The summary box appears only for a manual run with no duplicates. Otherwise
-                    // the duplicates dialog appears, including in automatic mode.
+                    // The summary box appears only for a manual run with no duplicates. Otherwise,
+                    // in a manual run, the duplicates dialog appears.
                     if ((!InicioAutomatico) && (!ArchivosImportados))
                     {
                         MessageBox.Show("Lectura de Archivo(s) Completada" + Environment.NewLine + " Total Registros: " + gridView1.RowCount + Environment.NewLine + " Errores Detectados: " + ContadorErroresSap, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                     }
-                    else
+                    else if (!InicioAutomatico)
                     {
                         // The wait form is closed and events are re-enabled before the modal
                         // dialog, so the dialog is not covered by the splash and the form is not
@@ -392,6 +391,10 @@ namespace AuditaNET.Forms.Paper
                     // columns from the DataTable when the source is set again.
                     gridView1.Columns.Clear();
                     ContadorErroresSap = 0;
+                    ArchivosImportados = false;
+                    Excepcionvacios = false;
+                    ErroresLectura = false;
+                    TablaTemporal.Clear();
 
                     if (!splashScreenManager1.IsSplashFormVisible)
                     {
@@ -489,6 +492,7 @@ namespace AuditaNET.Forms.Paper
             if (bEnableEvents)
             {
                 bEnableEvents = false;
+                contador = 1;
                 Cursor = Cursors.WaitCursor;
                 try
                 {
@@ -527,20 +531,22 @@ namespace AuditaNET.Forms.Paper
                         }
 
                         // An empty CFDIUUID is still saved for an "AP" row that has a VendorRFC.
-                        // The counter moves here and again below, so such rows count twice.
+                        // Other rows with a UUID length error or an "AP" row without VendorRFC are skipped.
                         if (string.IsNullOrEmpty(Row["CFDIUUID"].ToString()))
                         {
-                            splashScreenManager1.SetWaitFormDescription("Importando Informacion........." + contador + " de " + gridView1.RowCount);
-                            contador++;
-                            if (Row["DocumentCode"].ToString() != "AP")
+                            if ((Row["DocumentCode"].ToString() != "AP") || string.IsNullOrEmpty(Row["VendorRFC"].ToString()))
                             {
-                                continue;
-                            }
-                            if (string.IsNullOrEmpty(Row["VendorRFC"].ToString()))
-                            {
+                                splashScreenManager1.SetWaitFormDescription("Importando Informacion........." + contador + " de " + gridView1.RowCount);
+                                contador++;
                                 continue;
                             }
 
+                        }
+                        else if ((Row["CFDIUUID"].ToString().Length != 36) || ((Row["DocumentCode"].ToString() == "AP") && string.IsNullOrEmpty(Row["VendorRFC"].ToString())))
+                        {
+                            splashScreenManager1.SetWaitFormDescription("Importando Informacion........." + contador + " de " + gridView1.RowCount);
+                            contador++;
+                            continue;
                         }
 
                         // A zero result means no matching record exists, so the row is inserted.
@@ -591,6 +597,12 @@ namespace AuditaNET.Forms.Paper
                 }
                 catch (Exception ex)
                 {
+                    if (splashScreenManager1.IsSplashFormVisible)
+                    {
+                        splashScreenManager1.CloseWaitForm();
+                    }
+                    Cursor = Cursors.Default;
+                    bEnableEvents = true;
                     MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 }
             }
@@ -766,9 +778,12 @@ namespace AuditaNET.Forms.Paper
             }
             catch
             {
-                // Any parse error drops every row read so far, including rows from earlier files
-                // in the same scan, because the table is shared.
-                TablaTemporal.Clear();
+                // Any parse error drops the rows read so far from this file. Rows from earlier
+                // files in the same scan stay in the shared table.
+                foreach (DataRow Fila in TablaTemporal.Select(string.Format("FileName='{0}'", Filename.Replace("'", "''"))))
+                {
+                    TablaTemporal.Rows.Remove(Fila);
+                }
                 // ReadLine holds the line that failed. If that line is empty, the failure is
                 // reported as a file with blank lines.
                 if (string.IsNullOrEmpty(ReadLine))
