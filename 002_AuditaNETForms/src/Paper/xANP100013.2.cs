@@ -321,6 +321,7 @@ namespace AuditaNET.Forms.Paper
             else
             {
                 MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
             }
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK);
         }
