@@ -59,6 +59,7 @@ namespace AuditaNET.Forms.Paper
             {
                 MessageBox.Show("RFC de la compania no Configurada", "Configuracion Empresa", MessageBoxButtons.OK);
                 this.Close();
+                return;
             }
             this.FormNameBarStaticItem.Caption = this.Name;
             this.FHAFINDateEdit.EditValue = DateTime.Now;
@@ -375,6 +376,7 @@ namespace AuditaNET.Forms.Paper
             {
                 try
                 {
+                    if (hilo1 != null && hilo1.IsAlive) hilo1.Abort();
                     this.Close();
                 }
                 catch (ThreadAbortException)
@@ -502,8 +504,11 @@ namespace AuditaNET.Forms.Paper
 
                 try
                 {
+                    string RFCReporte = this.RFCTextEdit.Text;
+                    string TipoReporte = this.TipoComboBoxEdit.Text == "ZR Reports" ? "ZR" : this.TipoComboBoxEdit.Text;
+                    string UsuarioReporte = this.UserNameBarStaticItem.Caption;
                     ReportePaper = delegate () {
-                        GenerarRPT(FechaInicio, FechaFin, this.RFCTextEdit.Text, UUIDs, NumRefs, this.TipoComboBoxEdit.Text == "ZR Reports" ? "ZR" : this.TipoComboBoxEdit.Text, this.UserNameBarStaticItem.Caption, TIPOUUID, TIPONUMREF);
+                        GenerarRPT(FechaInicio, FechaFin, RFCReporte, UUIDs, NumRefs, TipoReporte, UsuarioReporte, TIPOUUID, TIPONUMREF);
                     };
 
                     hilo1 = new Thread(ReportePaper);
@@ -575,7 +580,7 @@ namespace AuditaNET.Forms.Paper
             {
                 // Tells the user that generation has started. The caption is cleared again once
                 // the report step ends.
-                this.ProgramMessageBarStaticItem.Caption = "Generando reporte espere por favor.....";
+                this.Invoke((MethodInvoker)delegate { this.ProgramMessageBarStaticItem.Caption = "Generando reporte espere por favor....."; });
 
                 CLS_GeneralConfig_BAL lobjGeneralConfigBAL = new CLS_GeneralConfig_BAL();
                 CLS_GeneralConfig_Info lobjGeneralConfigInfo = new CLS_GeneralConfig_Info();
@@ -622,10 +627,10 @@ namespace AuditaNET.Forms.Paper
                         CLS_Report LObjVisor = new CLS_Report();
                         LObjVisor.connectionString = CONFIG.SystemConnectionString;
                         LObjVisor.PerformReport(lObjReporte.Id, rptParamenters, 0);
-                        // The button is re-enabled only on this path, after PerformReport returns.
-                        this.GenerarReportebarButtonItem.Enabled = true;
+                        // The button is re-enabled after PerformReport returns.
+                        this.Invoke((MethodInvoker)delegate { this.GenerarReportebarButtonItem.Enabled = true; });
 
-                        this.ProgramMessageBarStaticItem.Caption = "Generación de Reporte Finalizada";
+                        this.Invoke((MethodInvoker)delegate { this.ProgramMessageBarStaticItem.Caption = "Generación de Reporte Finalizada"; });
 
                     }
                     catch (ThreadAbortException )
@@ -636,17 +641,19 @@ namespace AuditaNET.Forms.Paper
                 }
                 else
                 {
+                    this.Invoke((MethodInvoker)delegate { this.GenerarReportebarButtonItem.Enabled = true; });
                     MessageBox.Show(string.Format("No ha sido posible crear el reporte.{0}No se realizará ninguna acción.", Environment.NewLine), "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
 
 
-                this.ProgramMessageBarStaticItem.Caption = string.Empty;
+                this.Invoke((MethodInvoker)delegate { this.ProgramMessageBarStaticItem.Caption = string.Empty; });
 
             }
             catch (Exception ee)
             {
                 // Any other exception is shown with its message and stack trace, and the method
                 // ends there.
+                this.Invoke((MethodInvoker)delegate { this.GenerarReportebarButtonItem.Enabled = true; });
                 MessageBox.Show(ee.Message + Environment.NewLine + ee.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 return;
             }
