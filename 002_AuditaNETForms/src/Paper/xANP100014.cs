@@ -175,9 +175,12 @@ namespace AuditaNET.Forms.Paper
 		private void ReporteBarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
 		{
 			xANP100013 Reporte = new xANP100013();
-			if (Application.OpenForms.OfType<Form>().Where(pre => pre.Name == Reporte.Name).SingleOrDefault() != null)
+			Form ReporteAbierto = Application.OpenForms.OfType<Form>().Where(pre => pre.Name == Reporte.Name).SingleOrDefault();
+			if (ReporteAbierto != null)
 			{
 				Reporte.Close();
+				ReporteAbierto.Activate();
+				return;
 			}
 			Reporte.ShowDialog();
         }
@@ -223,6 +226,7 @@ namespace AuditaNET.Forms.Paper
 				Cursor = Cursors.WaitCursor;
 				try
 				{
+					ArchivosImportados = false;
 					DirectoryInfo CargarArchivos = new DirectoryInfo(DirectorioXML);
 					if (!this.splashScreenManager1.IsSplashFormVisible)
 						this.splashScreenManager1.ShowWaitForm();
@@ -378,7 +382,7 @@ namespace AuditaNET.Forms.Paper
                         //Abrir resumen 
                         xANP100023 Resumen = new xANP100023();
 						Resumen.textEditTotal.Text = NumberArchivos.ToString();
-						Resumen.textEditErrores.Text = gridView1.RowCount.ToString();
+						Resumen.textEditErrores.Text = (TablaB2BRegistrados == null ? 0 : TablaB2BRegistrados.Rows.Count).ToString();
 						Resumen.gridControl1.DataSource = TablaB2BRegistrados;
 						Resumen.ShowDialog();
 						// Setting this to null drops the listed names, so the next scan's summary
