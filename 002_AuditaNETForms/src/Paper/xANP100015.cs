@@ -74,7 +74,7 @@ namespace AuditaNET.Forms.Paper
 
                 if (daystask != 0 && speIntervalTask.Value <= 0)
                 {
-                    SetTask(filePath, Convert.ToDateTime(HoraTimeEdit.EditValue), daystask, TodoscheckEdit.Checked);
+                    SetTask(filePath, Convert.ToDateTime(HoraTimeEdit.EditValue), daystask, true);
 
                     var ConfAut = new CLS_ConfPaper_BAL();
                     if (generalConfig == null)
@@ -200,7 +200,8 @@ namespace AuditaNET.Forms.Paper
         }
         private void SetTask(string DirectorioPath, DateTime FechaInicio, DaysOfTheWeek daysOfWeek, bool enabled)
         {
-            TaskService ts = new TaskService();
+            using (TaskService ts = new TaskService())
+            {
             TaskDefinition td = ts.NewTask();
             TriggerCollection triggers = td.Triggers;
 
@@ -229,6 +230,7 @@ namespace AuditaNET.Forms.Paper
 
             // Register the main task definition.
             ts.RootFolder.RegisterTaskDefinition(@"\Paper" + "\\" + NombreTarea, td);
+            }
         }
 
         private void SetIntervalTask(string filePath, int SelectedInterval)
@@ -237,7 +239,8 @@ namespace AuditaNET.Forms.Paper
             {
                 try
                 {
-                    TaskService tService = new TaskService();
+                    using (TaskService tService = new TaskService())
+                    {
                     TimeTrigger tTime = new TimeTrigger();
 
                     tTime.Repetition.Interval = TimeSpan.FromMinutes(SelectedInterval);
@@ -249,9 +252,11 @@ namespace AuditaNET.Forms.Paper
                         eAction.Path = filePath;
                     }
                     tService.AddTask(@"\Paper" + "\\" + NombreTarea, tTime, eAction, null, null, TaskLogonType.InteractiveToken);
+                    }
                 }
                 catch (Exception)
                 {
+                    throw;
                 }
             }
         }
@@ -261,7 +266,8 @@ namespace AuditaNET.Forms.Paper
             using (TaskService ts = new TaskService())
             {
                 var t = ts.FindTask(NombreTarea, true);
-                t.Run();
+                if (t != null)
+                    t.Run();
             }
         }
 
