@@ -498,8 +498,8 @@ namespace AuditaNET.Forms.Paper
             this.DetallescheckEdit.Properties.Appearance.Options.UseBackColor = true;
             this.DetallescheckEdit.Properties.BorderStyle = DevExpress.XtraEditors.Controls.BorderStyles.NoBorder;
             this.DetallescheckEdit.Properties.Items.AddRange(new DevExpress.XtraEditors.Controls.RadioGroupItem[] {
-            new DevExpress.XtraEditors.Controls.RadioGroupItem(null, "Detalle Completo"),
-            new DevExpress.XtraEditors.Controls.RadioGroupItem(null, "Agrupado por Pagos/Notificaciones")});
+            new DevExpress.XtraEditors.Controls.RadioGroupItem(false, "Detalle Completo"),
+            new DevExpress.XtraEditors.Controls.RadioGroupItem(true, "Agrupado por Pagos/Notificaciones")});
             this.DetallescheckEdit.Size = new System.Drawing.Size(206, 49);
             this.DetallescheckEdit.TabIndex = 0;
             this.DetallescheckEdit.SelectedIndexChanged += new System.EventHandler(this.DetallescheckEdit_SelectedIndexChanged);
