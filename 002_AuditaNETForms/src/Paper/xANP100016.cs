@@ -105,6 +105,13 @@ namespace AuditaNET.Forms.Paper
                 CrearFondoColores(fore, rojob, cBordecolor, e);
             }
 
+            fore.Dispose();
+            whiteb.Dispose();
+            verdeb.Dispose();
+            amarillob.Dispose();
+            rojob.Dispose();
+            cBordecolor.Dispose();
+
             // Marking the event handled stops the editor from drawing the default item text over
             // the swatch.
             e.Handled = true;
@@ -485,7 +492,7 @@ namespace AuditaNET.Forms.Paper
                     {
                         bool _estatus = true;
                         string cadena = "";
-                        cadena = (IncluirgridView.EditingValue).ToString();
+                        cadena = Convert.ToString(IncluirgridView.EditingValue);
                         if (dt_Incluir.Select("NumeroProveedor='" + cadena.Replace("'", "''") + "'").Length == 0 && cadena != "")
                         {
                             if (_catalogos.ListaProveedores(cadena).Rows.Count != 0)
@@ -510,9 +517,9 @@ namespace AuditaNET.Forms.Paper
                     e.Handled = true;
                 }
             }
-            catch
+            catch (Exception ex)
             {
-
+                MessageBox.Show(ex.Message, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
         private void VaciarInluirsimpleButton_Click(object sender, EventArgs e)
@@ -592,7 +599,7 @@ namespace AuditaNET.Forms.Paper
                     {
                         bool _estatus = true;
                         string cadena = "";
-                        cadena = (ExcluirgridView.EditingValue).ToString();
+                        cadena = Convert.ToString(ExcluirgridView.EditingValue);
                         if (dt_Excluir.Select("NumeroProveedor='" + cadena.Replace("'", "''") + "'").Length == 0 && cadena != "")
                         {
                             if (_catalogos.ListaProveedores(cadena).Rows.Count != 0)
@@ -617,9 +624,9 @@ namespace AuditaNET.Forms.Paper
                     e.Handled = true;
                 }
             }
-            catch
+            catch (Exception ex)
             {
-
+                MessageBox.Show(ex.Message, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
         #endregion
