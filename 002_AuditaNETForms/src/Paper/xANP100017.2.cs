@@ -30,12 +30,11 @@ namespace AuditaNET.Forms.Paper
             bool isChecked = checkEdit.Checked;
             DialogResult dialogResult = DialogResult.None;
             bool answered = false;
-            // Only rows that the grid has currently laid out (RowsInfo) are visited, so rows of
-            // the same document that are scrolled out of view, or inside collapsed groups, keep
-            // their template flags.
-            foreach (GridRowInfo rowInfo in ((GridViewInfo)gridView.GetViewInfo()).RowsInfo)
+            // Every data row of the view is visited, including rows of the same document that are
+            // scrolled out of view or inside collapsed groups.
+            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
             {
-                int rowHandle = rowInfo.RowHandle;
+                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -147,9 +146,9 @@ namespace AuditaNET.Forms.Paper
             int dias = 0;
             DialogResult dialogResult = DialogResult.None;
             bool answered = false;
-            foreach (GridRowInfo rowInfo in ((GridViewInfo)gridView.GetViewInfo()).RowsInfo)
+            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
             {
-                int rowHandle = rowInfo.RowHandle;
+                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -241,9 +240,9 @@ namespace AuditaNET.Forms.Paper
             int focusedRowHandle = gridView.FocusedRowHandle;
             string docto = gridView.GetRowCellValue(focusedRowHandle, doctoColumn).ToString();
             bool isChecked = checkEdit.Checked;
-            foreach (GridRowInfo rowInfo in ((GridViewInfo)gridView.GetViewInfo()).RowsInfo)
+            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
             {
-                int rowHandle = rowInfo.RowHandle;
+                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -289,9 +288,9 @@ namespace AuditaNET.Forms.Paper
             int focusedRowHandle = gridView.FocusedRowHandle;
             string docto = gridView.GetRowCellValue(focusedRowHandle, doctoColumn).ToString();
             bool isChecked = checkEdit.Checked;
-            foreach (GridRowInfo rowInfo in ((GridViewInfo)gridView.GetViewInfo()).RowsInfo)
+            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
             {
-                int rowHandle = rowInfo.RowHandle;
+                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -339,9 +338,9 @@ namespace AuditaNET.Forms.Paper
             bool isChecked = checkEdit.Checked;
             DialogResult dialogResult = DialogResult.None;
             bool answered = false;
-            foreach (GridRowInfo rowInfo in ((GridViewInfo)gridView.GetViewInfo()).RowsInfo)
+            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
             {
-                int rowHandle = rowInfo.RowHandle;
+                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
