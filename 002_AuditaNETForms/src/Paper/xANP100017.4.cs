@@ -461,6 +461,8 @@ namespace AuditaNET.Forms.Paper
                     Cursor = Cursors.Default;
                 }
                 MessageBox.Show(exception.ToString(), "Envio de Notificaciones", MessageBoxButtons.OK);
+                dt.Clear();
+                dt_Errores.Clear();
             }
         }
 
@@ -566,7 +568,7 @@ namespace AuditaNET.Forms.Paper
 
             // If the template is not found or has no Id, the body is returned without the supplier
             // name and number filled in.
-            return emailTemplateInfo.Body;
+            return emailTemplateInfo != null ? emailTemplateInfo.Body : cuerpo;
         }
 
         /// <summary>
