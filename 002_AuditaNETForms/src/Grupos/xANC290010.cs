@@ -87,7 +87,7 @@ namespace AuditaNET.Forms.Grupos
                         xeb110014.ShowDialog(this);
                     }
                     // Reloads after the dialog closes so the new name appears in the grouped grid.
-                    GridControl1.DataSource = CurrentSettings.GruposBAL.GetGruposInfoDt(MonthComboBoxEdit.SelectedItem.ToString(), Convert.ToInt32(AnioSpinEdit.EditValue));
+                    GridControl1.DataSource = CurrentSettings.GruposBAL.GetGruposInfoBySatellite(MonthComboBoxEdit.SelectedItem.ToString(), Convert.ToInt32(AnioSpinEdit.EditValue), (int)CurrentSatellite);
                     GridView1.ExpandAllGroups();
                 }
                 else
@@ -294,7 +294,8 @@ namespace AuditaNET.Forms.Grupos
                             LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(_NewImagePath, _CurrentPDF.FileData);
 
                             //Abro el archivo
-                            Process process = new Process();
+                            using (Process process = new Process())
+                            {
                             process.StartInfo.FileName = _NewImagePath;
                             // Blocks the form until the viewer process exits, so the temporary
                             // file can be deleted afterwards; a viewer already running gives no
@@ -306,6 +307,7 @@ namespace AuditaNET.Forms.Grupos
                                 //Borro el archivo temporal
                                 try { File.Delete(_NewImagePath); }
                                 catch { }
+                            }
                             }
                         }
                     }                    
@@ -417,10 +419,15 @@ namespace AuditaNET.Forms.Grupos
                     //Sólo la llamada a report
                     CLS_Report _CURRENTd = new CLS_Report();
                     _CURRENTd.connectionString = CONFIG.SystemConnectionString;
-                    _CURRENTREPORT.PerformReport(_CurrentReport.Id, _Params, 0);
-                    //Borro el QR
-
-                    QRCodeBAL.DeleteQRCode(SatelliteID, _CurrentgMaestra.ID);
+                    try
+                    {
+                        _CURRENTREPORT.PerformReport(_CurrentReport.Id, _Params, 0);
+                    }
+                    finally
+                    {
+                        //Borro el QR
+                        QRCodeBAL.DeleteQRCode(SatelliteID, _CurrentgMaestra.ID);
+                    }
                 }
             }
             catch (Exception ex)
