@@ -380,9 +380,8 @@ namespace AuditaNET.Forms.Paper {
             // The payment document of the focused row is the grouping key for the loop below.
             var Fieldval_Pago = view.GetRowCellValue(focusedrowhandle, Col_pago).ToString();
             var value = chk.Checked;
-            foreach (DevExpress.XtraGrid.Views.Grid.ViewInfo.GridRowInfo row in view.GetViewInfo().RowsInfo)
+            for (int rHandle = 0; rHandle < view.DataRowCount; rHandle++)
             {
-                int rHandle = row.RowHandle;
                 if (view.IsDataRow(rHandle) && view.GetRowCellValue(rHandle, "DoctodePago39").ToString() == Fieldval_Pago)
                 {
                     if (view.GetRowCellValue(rHandle, "StatusP").ToString()=="V")
@@ -414,11 +413,10 @@ namespace AuditaNET.Forms.Paper {
             DialogResult dialogResult = DialogResult.None;
             bool Omitir = false;
 
-            // RowsInfo comes from the view's layout info, so the loop reaches the rows the view
-            // has currently laid out, not every row in the data source.
-            foreach (DevExpress.XtraGrid.Views.Grid.ViewInfo.GridRowInfo row in view.GetViewInfo().RowsInfo)
+            // Every data row of the view is visited, including rows scrolled out of view or inside
+            // collapsed groups.
+            for (int rHandle = 0; rHandle < view.DataRowCount; rHandle++)
             {
-                int rHandle = row.RowHandle;
                 if (view.IsDataRow(rHandle) && view.GetRowCellValue(rHandle, "DoctodePago39").ToString() == Fieldval_Pago)
                 {
                     if (view.GetRowCellValue(rHandle, "StatusP").ToString()=="V" || view.GetRowCellValue(rHandle, "StatusP").ToString() == "R")
