@@ -366,14 +366,14 @@ namespace AuditaNET.Forms.Paper
 					gridControl1.DataSource = TablaTemporal;
 					
 					// The plain message appears only on a manual run with no skipped files.
-					// Otherwise the summary dialog opens. The wait form is closed before
+					// Otherwise, on a manual run, the summary dialog opens. The wait form is closed before
 					// ShowDialog here, because the finally block runs only after the dialog
 					// returns.
 					if (InicioAutomatico==false && ArchivosImportados==false)
 					{
                         MessageBox.Show("Cargar de XML Completada: " + Environment.NewLine + "Archivos Totales:" + NumberArchivos + Environment.NewLine + " Procesados:" + gridView1.RowCount, "Cargar XML", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                     }
-                    else
+                    else if (InicioAutomatico==false)
                     {
 						if (this.splashScreenManager1.IsSplashFormVisible)
 							this.splashScreenManager1.CloseWaitForm();
