@@ -252,7 +252,7 @@ namespace AuditaNET.Forms.Paper
             this.TipoUUIDradioGroup.Properties.Appearance.Options.UseBackColor = true;
             this.TipoUUIDradioGroup.Properties.Items.AddRange(new DevExpress.XtraEditors.Controls.RadioGroupItem[] {
             new DevExpress.XtraEditors.Controls.RadioGroupItem(null, "Factura"),
-            new DevExpress.XtraEditors.Controls.RadioGroupItem(null, "Compl. Pago")});
+            new DevExpress.XtraEditors.Controls.RadioGroupItem(true, "Compl. Pago")});
             this.TipoUUIDradioGroup.Size = new System.Drawing.Size(88, 63);
             this.TipoUUIDradioGroup.TabIndex = 13;
             // 
@@ -393,7 +393,7 @@ namespace AuditaNET.Forms.Paper
             this.TipoNumRefradioGroup.Properties.Appearance.Options.UseBackColor = true;
             this.TipoNumRefradioGroup.Properties.Items.AddRange(new DevExpress.XtraEditors.Controls.RadioGroupItem[] {
             new DevExpress.XtraEditors.Controls.RadioGroupItem(null, "Factura"),
-            new DevExpress.XtraEditors.Controls.RadioGroupItem(null, "Compl. Pago")});
+            new DevExpress.XtraEditors.Controls.RadioGroupItem(true, "Compl. Pago")});
             this.TipoNumRefradioGroup.Size = new System.Drawing.Size(88, 63);
             this.TipoNumRefradioGroup.TabIndex = 14;
             // 
