@@ -151,9 +151,9 @@ namespace AuditaNET.Forms.Paper
             else
             {
                 MessageBox.Show("El archivo no se pudo guardar." + System.Environment.NewLine + System.Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
-                
+                return;
             }
-            // Shown on every path, after either error message too.
+            // Shown once the file is saved, even after a failed open.
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK);
 
 
