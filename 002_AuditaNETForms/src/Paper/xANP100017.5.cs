@@ -73,8 +73,9 @@ namespace AuditaNET.Forms.Paper
             else
             {
                 MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
             }
-            // This message is shown whether or not saving or opening the file succeeded.
+            // Shown once the file is saved, even after a failed open.
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK);
         }
 
@@ -564,6 +565,7 @@ namespace AuditaNET.Forms.Paper
             else
             {
                 MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
             }
             MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK);
         }
