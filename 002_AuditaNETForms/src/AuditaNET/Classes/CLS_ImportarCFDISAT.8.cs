@@ -187,6 +187,7 @@ namespace AuditaNET.Classes
                             // For example, C:\x\ABC.xml yields ABC. It is replaced by the parsed
                             // UUID once the invoice is read.
                             UUIDActivo = info.Substring(info.LastIndexOf(@"\") + 1, info.LastIndexOf(".") - info.LastIndexOf(@"\") - 1);
+                            UUIDFile = UUIDActivo;
                             if (versionComprobante != "4.0")
                             {
 
@@ -539,9 +540,8 @@ namespace AuditaNET.Classes
                                 {
                                     Directory.CreateDirectory(pathX);
                                 }
-                                // UUIDFile is only set for non-4.0 files, so a 4.0 file is named
-                                // after the previous non-4.0 file in the run, or after an empty
-                                // value if none came before.
+                                // UUIDFile is set from the file name before the version check,
+                                // so a 4.0 file keeps its own name here.
                                 string path = Path.Combine(pathX, string.Format("{0}.xml",UUIDFile));
                                 if (File.Exists(path))
                                 {
