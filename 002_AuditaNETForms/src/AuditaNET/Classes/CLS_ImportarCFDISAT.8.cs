@@ -120,15 +120,14 @@ namespace AuditaNET.Classes
 
                 MssgGeneral = "Cargando información de directorio...";
                 var directory = new DirectoryInfo(PathXMLs);
-                // The directory is enumerated twice, once to count and once to iterate. Files
-                // added or removed between the two calls can leave the last batch without its
-                // closing condition.
-                var fileCount = directory.GetFiles("*.xml").Count();
+                // The directory is listed once, so the count and the iteration match.
+                var xmlFiles = directory.GetFiles("*.xml");
+                var fileCount = xmlFiles.Count();
                 var results = new List<List<string>>();
                 var newList = new List<string>();
                 int j = 0;
                 int fileCount2 = 0;
-                foreach (var item in directory.GetFiles("*.xml"))
+                foreach (var item in xmlFiles)
                 {
                     newList.Add(item.FullName);
                     fileCount2++;
