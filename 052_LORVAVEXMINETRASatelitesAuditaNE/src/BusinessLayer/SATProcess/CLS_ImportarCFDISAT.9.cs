@@ -115,14 +115,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
 
                 var directoryXMLTemp = new DirectoryInfo(PathXMLs);
 
-                int totalFiles = directoryXMLTemp.GetFiles("*.xml").Count();
+                var xmlFiles = directoryXMLTemp.GetFiles("*.xml");
+                int totalFiles = xmlFiles.Count();
 
                 List<List<String>> lstListFiles = new List<List<string>>();
                 var lstExcludeFiles = new List<string>();
 
                 int iFiles = 0;
                 int iTotalFiles = 0;
-                foreach (var fileInfo in directoryXMLTemp.GetFiles("*.xml"))
+                foreach (var fileInfo in xmlFiles)
                 {
 
                     lstExcludeFiles.Add(fileInfo.FullName);
@@ -130,8 +131,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                     iFiles++;
                     // Cuts the listing into batches of at most 2000 paths. The second condition
                     // closes the last, shorter batch: with 4500 files the batches hold 2000, 2000
-                    // and 500. If the folder changes between the count and this listing, the last
-                    // batch may never be closed and its files are skipped.
+                    // and 500.
                     if (iFiles == 2000 || iTotalFiles == totalFiles)
                     {
                         lstListFiles.Add(lstExcludeFiles);
