@@ -204,13 +204,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                 MssgGeneral = "Cargando información de directorio...";
 
                 DirectoryInfo importar = new DirectoryInfo(PathXMLs);
-                int totalFiles = importar.GetFiles("*.xml").Count();
+                FileInfo[] xmlFiles = importar.GetFiles("*.xml");
+                int totalFiles = xmlFiles.Count();
                 List<List<string>> fileToProcess = new List<List<string>>();
                 List<string> fileList = new List<string>();
                 int numberof1000 = 0;
                 int numberOfFiles = 0;
 
-                foreach (FileInfo fileItem in importar.GetFiles("*.xml"))
+                foreach (FileInfo fileItem in xmlFiles)
                 {
                     fileList.Add(fileItem.FullName);
                     numberOfFiles++;
