@@ -40,8 +40,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
     {
         /// <summary>
         /// Runs one import pass for a single CFDI file chosen on the test form. It fills every SAT
-        /// book in memory, writes them with InsertBooksSAT, and repeats the whole pass until that
-        /// insert returns no error. Each attempt, failed or not, adds one log row to gBitacoraSAT.
+        /// book in memory, writes them with InsertBooksSAT, and repeats the whole pass once if that
+        /// insert returns an error. Each attempt, failed or not, adds one log row to gBitacoraSAT.
         /// It always reports the session status in the finally block.
         /// </summary>
         public void test_bulk(string XMLFile_)
@@ -1003,11 +1003,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess
                         TerminoBusqueda = Convert.ToBoolean(dtStatusTemp.Rows[0]["SearchFinished"]);
                     }
 
-                    // countFiles is never changed in this method, so every pass, including a
-                    // retry, waits 10 seconds.
+                    // The 10-second pause follows only the first pass, so a failed insert is
+                    // retried once.
                     if (countFiles == 0)
                         Thread.Sleep(10000);
-                } while (error != string.Empty);
+                    countFiles++;
+                } while (error != string.Empty && countFiles == 1);
 
                 #endregion
                 return;
