@@ -657,6 +657,10 @@ namespace AuditaNET.Forms.Articulo69
                         }
                     }
                 }
+                else
+                {
+                    VerificacionFinalizada = true;
+                }
             }
             catch (ThreadAbortException)
             {
@@ -665,6 +669,8 @@ namespace AuditaNET.Forms.Articulo69
             catch (Exception ex)
             {
                 MessageBox.Show("ValidateIndividualArticulo69: " + ex.Message);
+                Total_Encontrado = Total_A_Verificar;
+                VerificacionFinalizada = true;
             }
         }
 
