@@ -4,6 +4,7 @@ using System.Data;
 using System.Diagnostics;
 using System.Drawing;
 using System.IO;
+using System.Runtime.InteropServices;
 using System.Threading;
 using System.Windows.Forms;
 using AuditaNET.Classes;
@@ -865,6 +866,9 @@ namespace AuditaNET.Forms.Articulo69
             }
         }
 
+        [DllImport("user32.dll", SetLastError = true)]
+        private static extern bool DestroyIcon(IntPtr hIcon);
+
         /// <summary>
         /// Unattended run. It verifies article 69 and then 69B, shows a tray notice for each, and
         /// closes the form at the end or on any error. It does nothing unless AutoVerify is Yes.
@@ -874,7 +878,8 @@ namespace AuditaNET.Forms.Articulo69
             if (AutoVerify == AutoStart.Yes)
             {
                 Bitmap bit = new Bitmap(Resources.Search);
-                Icon icono = Icon.FromHandle(bit.GetHicon());
+                IntPtr hIcono = bit.GetHicon();
+                Icon icono = Icon.FromHandle(hIcono);
                 try
                 {
                     getNotifyIcon(icono, CurrentArticle.ToString(), CurrentArticle.ToString(), "Iniciando proceso: Verificar RFC.", ToolTipIcon.Info, 3000);
@@ -912,6 +917,14 @@ namespace AuditaNET.Forms.Articulo69
                     getNotifyIcon(icono, CurrentArticle.ToString(), CurrentArticle.ToString(), string.Format("verifyRFCs: {0}", ex.Message),
                                 ToolTipIcon.Error, 3000);
                     Close();
+                }
+                finally
+                {
+                    icono.Dispose();
+                    // The handle is a Windows icon only on Windows; Mono has no user32 DestroyIcon.
+                    if (Environment.OSVersion.Platform == PlatformID.Win32NT)
+                        DestroyIcon(hIcono);
+                    bit.Dispose();
                 }
             }
         
