@@ -307,9 +307,8 @@ namespace AuditaNET.Forms.Articulo69
                     if (!ValidarDatatable)
                         ValidarDatatable = true;
 
-                    // The grid binds to Tables[0], which is RFCInternos only while it is the sole
-                    // table in dsVALIDATIONS.
-                    gridControl2.DataSource = dsVALIDATIONS.Tables[0];
+                    // The grid binds to the "RFCInternos" table by name.
+                    gridControl2.DataSource = dsVALIDATIONS.Tables["RFCInternos"];
                     gridControl2.RefreshDataSource();
                 }
                 else
