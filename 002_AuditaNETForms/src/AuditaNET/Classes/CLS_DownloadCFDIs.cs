@@ -54,6 +54,7 @@ namespace AuditaNET.Classes
         string Limit2000Code = "Limite2000";
         string LimitGralMssg = string.Empty;
         bool Overwrite = false;
+        bool FoundedCFDIsFailed = false;
 
         #endregion Atributos
 
@@ -195,7 +196,7 @@ namespace AuditaNET.Classes
                         // empty batches, and drains leftover rows after it ends. The loop relies
                         // on GetFoundedCFDIs returning a table, because it returns an empty one on
                         // failure.
-                        while (!SearchFinished || (TableCFDIs.Rows.Count > 0))
+                        while (!SearchFinished || (TableCFDIs.Rows.Count > 0) || FoundedCFDIsFailed)
                         {
                             TryToDownload(TableCFDIs, Cookie);
 
@@ -210,11 +211,11 @@ namespace AuditaNET.Classes
                             TableCFDIs = GetFoundedCFDIs(ProcessId, BatchSize, String.Empty);
                             if (TableCFDIs == null)
                             {
-                                // Pauses before re-polling when a query returned nothing, or when
-                                // the search is still running and no rows are pending yet.
+                                // Pauses before re-polling when a query returned nothing or failed,
+                                // or when the search is still running and no rows are pending yet.
                                 System.Threading.Thread.Sleep(5000);
                             }
-                            else if (!SearchFinished && TableCFDIs.Rows.Count <= 0)
+                            else if ((!SearchFinished || FoundedCFDIsFailed) && TableCFDIs.Rows.Count <= 0)
                             {
                                 System.Threading.Thread.Sleep(5000);
                             }
@@ -400,7 +401,7 @@ namespace AuditaNET.Classes
                                 }
                                 else
                                 {
-                                    XMLsExists.Add(TableCFDIs.Rows[index]["UUID"].ToString());
+                                    lock (XMLsExists) XMLsExists.Add(TableCFDIs.Rows[index]["UUID"].ToString());
                                     SetCFDIDownloadStatus(ProcessId, TableCFDIs.Rows[index]["UUID"].ToString(), false, "El comprobante ya existe");
                                 }
                             }
@@ -415,6 +416,10 @@ namespace AuditaNET.Classes
                             loopState.Stop();
                             
                             throw new Exception(string.Format("La descarga se detuvo por problemas con el Internet"));
+                        }
+                        finally
+                        {
+                            clients.Dispose();
                         }
                     }
                 });
@@ -761,10 +766,12 @@ namespace AuditaNET.Classes
                 string consulta = string.Format(@"select top {2} UUID, URL, CFDIType from {0} where SessionId = {1} and URL not like 'Descargado:%' and Downloaded = 0 and (Cancelled = 0 or CFDIType = 0) {3}"
                     , "SATProcessCFDI", SessionId, Top, NotDownloaded);
 
+                FoundedCFDIsFailed = false;
                 return SqlHelper.ExecuteDatatable(consulta, ConnectionString);
             }
             catch (Exception)
             {
+                FoundedCFDIsFailed = true;
                 return new DataTable
                 {
                     Columns =
