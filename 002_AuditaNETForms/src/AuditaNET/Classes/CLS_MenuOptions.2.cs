@@ -116,10 +116,10 @@ namespace AuditaNET.Classes
                             {
                                 ANAI2.sendMailAuto = true;
                             }
-                            // Index 1 is read whenever the list has at least one entry, so a
-                            // one-entry list throws here. An empty string skips the day count, and
-                            // a non-numeric value throws FormatException from Convert.ToInt32.
-                            if (m_ParameterList[1] != "")
+                            // Index 1 is read only when the list has a second entry. An empty
+                            // string skips the day count, and a non-numeric value throws
+                            // FormatException from Convert.ToInt32.
+                            if (m_ParameterList.Count > 1 && m_ParameterList[1] != "")
                             {
                                 ANAI2.NumeroDias = Convert.ToInt32(m_ParameterList[1]);
                             }
@@ -300,20 +300,19 @@ namespace AuditaNET.Classes
                     break;
                 case "ANBN":
                     VerifySelectProject(m_ParameterList);
-                    if (m_ParameterList != null && m_ParameterList.Count > 0)
+                    if (m_ParameterList != null && m_ParameterList.Count > 1)
                     {
                         CLS_ImportarCFDISATv2 cls_ImportarCFDISATv2 = new CLS_ImportarCFDISATv2(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
-                        // The guard only ensures one entry, but two are read here, so a one-entry
-                        // list throws on index 1.
+                        // The guard ensures both entries read here are present.
                         cls_ImportarCFDISATv2.ImportWeb(Convert.ToInt32(m_ParameterList[0]), Convert.ToInt32(m_ParameterList[1]));
                     }
                     break;
                 case "ANBO":
                     VerifySelectProject(m_ParameterList);
-                    if (m_ParameterList != null && m_ParameterList.Count > 0)
+                    if (m_ParameterList != null && m_ParameterList.Count > 1)
                     {
-                        // Like the web import above, this reads index 1 after checking only for at
-                        // least one entry.
+                        // Like the web import above, this reads index 1 after checking for at
+                        // least two entries.
                         PerformShowImportResults(Convert.ToInt32(m_ParameterList[0]), Convert.ToInt32(m_ParameterList[1]));
                     }
                     break;
@@ -471,10 +470,10 @@ namespace AuditaNET.Classes
                     performComprobantesCancelados(m_ParameterList);
                     break;
                 case "RPAPER":
-                    if (m_ParameterList != null && m_ParameterList.Count > 0)
+                    if (m_ParameterList != null && m_ParameterList.Count > 1)
                     {
-                        // Both indices are read after checking only that the list has at least one
-                        // entry.
+                        // Both indices are read after checking that the list has at least two
+                        // entries.
                         CorregirPaper(Convert.ToInt32(m_ParameterList[0]), Convert.ToInt32(m_ParameterList[1]));
                     }
                     break;
@@ -726,11 +725,9 @@ namespace AuditaNET.Classes
                     }
                     else
                     {
-                        // The MessageBoxIcon value is passed as a format argument rather than as
-                        // the box's icon. Because the format string has no placeholder, only the
-                        // text is shown. An empty but non-null list does nothing and shows no
-                        // message.
-                        MessageBox.Show(string.Format("No ha seleccionado ningún documento", MessageBoxIcon.Information));
+                        // The message is shown with an information icon. An empty but non-null
+                        // list does nothing and shows no message.
+                        MessageBox.Show("No ha seleccionado ningún documento", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                     }
                     break;
                 case "LNFULL":
@@ -1042,9 +1039,9 @@ namespace AuditaNET.Classes
                     xANC770010 ANBQWS = new xANC770010();
                     if (m_ParameterList != null)
                     {
-                        // The guard requires more than two entries, but index 3 is also read.
-                        // Exactly three entries throw ArgumentOutOfRangeException on the month
-                        // division.
+                        // The guard requires more than two entries. Index 3 is read only when
+                        // present; with exactly three entries the month division keeps its
+                        // default.
                         if (m_ParameterList.Count > 2)
                         {
                             if (m_ParameterList.FindAll(x => x.Contains("AUTOSTART")).Count > 0)
@@ -1057,7 +1054,8 @@ namespace AuditaNET.Classes
                             // Both values go through Convert.ToInt16, so they must be numeric and
                             // fit in a 16-bit range.
                             ANBQWS.MesesAtras = Convert.ToInt16(m_ParameterList[2].ToString());
-                            ANBQWS.DivisionMes = Convert.ToInt16(m_ParameterList[3].ToString());
+                            if (m_ParameterList.Count > 3)
+                                ANBQWS.DivisionMes = Convert.ToInt16(m_ParameterList[3].ToString());
                         }
                     }
                     ANBQWS.ShowDialog();
