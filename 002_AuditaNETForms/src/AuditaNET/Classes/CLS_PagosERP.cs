@@ -67,8 +67,8 @@ namespace AuditaNET.Classes
 
         /// <summary>
         /// Only files whose last validated row belonged to the company are queued to be moved.
-        /// HasError and IsItCompany are overwritten row by row in CreateRow, so the last such row
-        /// decides the destination folder.
+        /// IsItCompany is overwritten row by row in CreateRow, while HasError is cleared for each
+        /// file and set by any failing row of the company, which decides the destination folder.
         /// </summary>
         private void ProcesarArchivos(string FileName)
         {
@@ -78,14 +78,13 @@ namespace AuditaNET.Classes
                 {
                     if (resultInfo.HasError)
                     {
-                        // Dictionary.Add throws if the same path is queued twice, for example when
-                        // the same file list is loaded again before MoverArchivos clears the
-                        // queue.
-                        FilesToMove.Add(FileName, ConfigInfo.ErroresPath);
+                        // Queuing the same path again, for example when the same file list is
+                        // loaded again, replaces its earlier destination.
+                        FilesToMove[FileName] = ConfigInfo.ErroresPath;
                     }
                     else
                     {
-                        FilesToMove.Add(FileName, ConfigInfo.ExitososPath);
+                        FilesToMove[FileName] = ConfigInfo.ExitososPath;
                     }
 
                     // ErrorLoad only ever turns true here and stays true for the rest of the load,
@@ -283,6 +282,7 @@ namespace AuditaNET.Classes
                 // Row numbering starts at 1 for each file and only advances when CreateRow adds a
                 // row.
                 int count = 1;
+                resultInfo.HasError = false;
                 if (new FileInfo(path).Extension.ToLower() == ".txt")
                 {
                     //Leemos el archivo
@@ -698,10 +698,18 @@ namespace AuditaNET.Classes
                     {
                         if (!string.IsNullOrEmpty(datos[23].ToString().Trim()))
                         {
-                            // TipoCambioDR is a double column, so a non-numeric text here makes
-                            // the row assignment throw, and CreateRow rethrows, stopping the whole
-                            // file.
-                            dr[23] = datos[23].ToString().Trim();
+                            // TipoCambioDR is a double column, so a non-numeric text here marks
+                            // the row as an error.
+                            result = 0;
+                            if (double.TryParse(datos[23].ToString(), out result))
+                            {
+                                dr[23] = result;
+                            }
+                            else
+                            {
+                                isError = true;
+                                error = "[Error de conversion de Tipo de Cambio DR] " + error;
+                            }
                         }
                         else
                         {
@@ -811,17 +819,13 @@ namespace AuditaNET.Classes
                     dtLayoutPagos.AcceptChanges();
                 }
 
-                // The last row belonging to the company sets HasError. ProcesarArchivos later
-                // reads it to pick the folder for the whole file.
+                // Any failing row belonging to the company sets HasError for the current file.
+                // ProcesarArchivos later reads it to pick the folder for the whole file.
                 if (resultInfo.IsItCompany == true)
                 {
                     if (Convert.ToBoolean(dr[31]) == true)
                     {
                         resultInfo.HasError = true;
-                    }
-                    else
-                    {
-                        resultInfo.HasError = false;
                     }
 
                 }
@@ -932,11 +936,9 @@ namespace AuditaNET.Classes
                 int ImportedDocumentCounter = 0;
                 foreach (DataRow row in datos.Rows)
                 {
-                    // The first row whose version matches none of the list ends the whole method.
-                    // The remaining rows, the ErrorLoad update and the REFRESHSOURCE event are all
-                    // skipped.
+                    // A row whose version matches none of the list is skipped.
                     if (!justCFDIVersion.Any(row[1].ToString().Contains))
-                        return;
+                        continue;
 
 
 
@@ -1247,7 +1249,16 @@ namespace AuditaNET.Classes
                     {
                         if (!string.IsNullOrEmpty(datosArray[23].ToString().Trim()))
                         {
-                            dr[23] = datosArray[23].ToString().Trim();
+                            result = 0;
+                            if (double.TryParse(datosArray[23].ToString(), out result))
+                            {
+                                dr[23] = result;
+                            }
+                            else
+                            {
+                                isError = true;
+                                error = "[Error de conversion de Tipo de Cambio DR] " + error;
+                            }
                         }
                         else
                         {
@@ -1345,10 +1356,6 @@ namespace AuditaNET.Classes
                         {
                             resultInfo.HasError = true;
                         }
-                        else
-                        {
-                            resultInfo.HasError = false;
-                        }
 
                     }
                 }
@@ -1408,6 +1415,7 @@ namespace AuditaNET.Classes
         /// </summary>
         public void CreateFileCsv(string Tipo, string IsSoloSAT)
         {
+            string RFCEmpresa = string.Empty;
             try
             {
                 if (this.LoadingSplash.IsSplashFormVisible == false)
@@ -1434,8 +1442,8 @@ namespace AuditaNET.Classes
 
                 DataSet ds = ComplementosPagosBAL.GetConciliacionPagos("", "", Tipo, "", "", SoloSAT);
 
-                // Both tables must have rows; otherwise no file is written and the wait form
-                // opened above is left showing.
+                // Both tables must have rows; otherwise no file is written. The wait form
+                // opened above is closed at the end.
                 if (ds.Tables[0] != null && ds.Tables[1] != null && ds.Tables[0].Rows.Count > 0 && ds.Tables[1].Rows.Count > 0)
                 {
                     DataTable tb = OrderTablesResumen(ds.Tables[0], "Resumen");
@@ -1443,7 +1451,7 @@ namespace AuditaNET.Classes
                     // The company RFC for the file names is taken from the row numbered 1, which
                     // OrderTablesResumen assigns to the first row. Commas are replaced by spaces.
                     DataRow[] rows = tb.Select("No= 1");
-                    string RFCEmpresa = string.Empty;
+                    RFCEmpresa = string.Empty;
                     foreach (DataRow rw in rows)
                     {
                         RFCEmpresa = rw["RFCEmpresa"].ToString().Replace(",", " ");
@@ -1501,11 +1509,11 @@ namespace AuditaNET.Classes
                 CLS_EstuderConfigurationInfo _Info = new CLS_EstuderConfigurationInfo();
                 CLS_ClientConfiguration _ConfigBAL = new CLS_ClientConfiguration();
                 _Info = _ConfigBAL.GetConfig();
-                // These names have no RFC suffix, unlike the names written above.
+                // These names match the names written above.
                 // File.GetLastWriteTime returns a fixed 1601 date for missing files, which is
                 // never today, so missing files also trigger the mail.
-                DateTime fecharesumen = System.IO.File.GetLastWriteTime(string.Format("{0}\\{1}.csv", config.ExitososPath.ToString(), "ResumenGlobal"));
-                DateTime fechadetalle = System.IO.File.GetLastWriteTime(string.Format("{0}\\{1}.csv", config.ExitososPath.ToString(), "DetalladoGlobal"));
+                DateTime fecharesumen = System.IO.File.GetLastWriteTime(string.Format("{0}\\{1}_{2}{3}.csv", config.ExitososPath.ToString(), "ResumenGlobal", RFCEmpresa, Tipo == "P" ? "" : "_C"));
+                DateTime fechadetalle = System.IO.File.GetLastWriteTime(string.Format("{0}\\{1}_{2}{3}.csv", config.ExitososPath.ToString(), "DetalladoGlobal", RFCEmpresa, Tipo == "P" ? "" : "_C"));
 
                 // The mail is skipped when the SMTP login is empty or equals the built-in
                 // notification address.
@@ -1554,7 +1562,13 @@ namespace AuditaNET.Classes
                 }
                 throw new Exception(string.Format("CreateFileCsv: {0}", exc.Message));
             }
-            
+            finally
+            {
+                if (this.LoadingSplash.IsSplashFormVisible == true)
+                {
+                    this.LoadingSplash.CloseWaitForm();
+                }
+            }
         }
 
 
@@ -2250,7 +2264,7 @@ namespace AuditaNET.Classes
                     else
                     {
                         // With IsFile, the same file list is read once for every company row. Each
-                        // pass queues the same path again, and the queue's Add rejects duplicates.
+                        // pass queues the same path again, replacing the earlier entry.
                         var arrFiles = filesPath.Split('|');
                         ImportedDocumentCounter = arrFiles.Length;
                         foreach (string fileName in arrFiles)
