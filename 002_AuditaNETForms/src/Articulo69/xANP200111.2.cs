@@ -765,9 +765,9 @@ namespace AuditaNET.Forms.Articulo69
                         dsVALIDATIONS.Relations.Add(relFACTURAS);
                     }
                         
-                    // Tables[0] is the RFC table because it is always added first. The same
-                    // ordering makes Tables[1] the invoices used by AcceptChanges elsewhere.
-                    gridControl2.DataSource = dsVALIDATIONS.Tables[0];
+                    // The RFC table is bound by name, so it is shown even when an individual
+                    // run's "RFCExternos" table sits before it in the set.
+                    gridControl2.DataSource = dsVALIDATIONS.Tables["RFCInternos"];
                     gridControl2.RefreshDataSource();
                 }
                 else
