@@ -383,9 +383,8 @@ namespace AuditaNET.Forms.Articulo69
                             DataRelation Relation = new DataRelation("Facturas", dtRFCsInternos.Columns["RFC"], dtFACTURAS.Columns["RFC"], false);
                             dsVALIDATIONS.Relations.Add(Relation);
                         }
-                        // The grid binds to the first table, which is RFCInternos only while it is
-                        // the first one added.
-                        gridControl2.DataSource = dsVALIDATIONS.Tables[0];
+                        // The grid binds to RFCInternos by name, wherever it sits in the set.
+                        gridControl2.DataSource = dsVALIDATIONS.Tables["RFCInternos"];
                         gridControl2.RefreshDataSource();
                     }
 
