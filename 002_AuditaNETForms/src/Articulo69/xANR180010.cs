@@ -594,7 +594,7 @@ namespace AuditaNET.Forms.Articulo69
                             int i = 0;
 
                             // Each row is exported on its own with its own report, unlike Ver PDF,
-                            // which sends all IDs to one report.
+                            // which sends the IDs of each source to that source's report.
                             if (adrSelected != null && adrSelected.Count() > 0)
                             {
                                 foreach (DataRow dr in adrSelected)
