@@ -327,8 +327,8 @@ namespace AuditaNET.Forms.Articulo69
         }
 
         /// <summary>
-        /// The events fire in this order: SHOWLOADING, one CargaEmpresa per branch, then FINISHED
-        /// or ERROR.
+        /// The events fire in this order: SHOWLOADING, one CargaEmpresa per branch (with an ERROR for
+        /// a branch whose query fails), then FINISHED or ERROR.
         /// </summary>
         private void LoadFormOnThread()
         {
