@@ -363,7 +363,7 @@ namespace AuditaNET.Forms.Paper {
 
         }
         /// <summary>
-        /// Mirrors the new Notificar value onto every laid-out row with the same DoctodePago39, so
+        /// Mirrors the new Notificar value onto every row with the same DoctodePago39, so
         /// all lines of one payment are notified together. Only "V" and "R" rows are changed; rows
         /// with any other StatusP keep their own value.
         /// </summary>
