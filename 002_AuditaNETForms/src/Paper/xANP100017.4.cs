@@ -566,8 +566,8 @@ namespace AuditaNET.Forms.Paper
                 emailTemplateInfo.Body = emailTemplateInfo.Body.Replace("@NumeroProveedor", NumProveedor); 
             }
 
-            // If the template is not found or has no Id, the body is returned without the supplier
-            // name and number filled in.
+            // If the template is not found, an empty body is returned. If it has no Id, the body is
+            // returned without the supplier name and number filled in.
             return emailTemplateInfo != null ? emailTemplateInfo.Body : cuerpo;
         }
 
