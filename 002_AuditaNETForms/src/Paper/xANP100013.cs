@@ -367,7 +367,7 @@ namespace AuditaNET.Forms.Paper
         }
 
         /// <summary>
-        /// After confirmation the form is closed.
+        /// After confirmation a report thread still running is aborted and the form is closed.
         /// </summary>
         private void CancelarReportebarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {
