@@ -72,8 +72,8 @@ namespace AuditaNET.Forms.Articulo69
             try
             {
                 // bEnableEvents works as a re-entrancy guard. Clicks during a background load, or
-                // during a running export, are ignored. The finally block always sets it back to
-                // true.
+                // during a running export, return above without entering this try, so only the
+                // click that runs the export has the finally block set it back to true.
                 if (bEnableEvents)
                 {
                     bEnableEvents = false;
