@@ -133,7 +133,7 @@ namespace AuditaNET.Classes
                     fileCount2++;
                     j++;
                     // Batches are closed at 2000 files, or when the running count reaches the
-                    // total from the first enumeration. For example, 4500 files give batches of
+                    // total counted above. For example, 4500 files give batches of
                     // 2000, 2000 and 500. With zero files, results stays empty and only the
                     // catalog import runs.
                     if (j == 2000 || fileCount2 == fileCount)
