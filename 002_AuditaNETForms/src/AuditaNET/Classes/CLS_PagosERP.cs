@@ -1451,7 +1451,6 @@ namespace AuditaNET.Classes
                     // The company RFC for the file names is taken from the row numbered 1, which
                     // OrderTablesResumen assigns to the first row. Commas are replaced by spaces.
                     DataRow[] rows = tb.Select("No= 1");
-                    RFCEmpresa = string.Empty;
                     foreach (DataRow rw in rows)
                     {
                         RFCEmpresa = rw["RFCEmpresa"].ToString().Replace(",", " ");
