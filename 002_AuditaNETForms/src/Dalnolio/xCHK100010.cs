@@ -277,7 +277,7 @@ namespace AuditaNET.Forms.Dalnolio
 
         /// <summary>
         /// Gets or creates each report in a fixed order for the current project and records the
-        /// names of those whose call returned zero or less.
+        /// names of those whose call returned zero or less or threw.
         /// </summary>
         private void CreateReports(CLS_BackgroundCallBack CallBack, int Index)
         {
