@@ -49,8 +49,8 @@ Public Class CLS_ExecutableArguments
                 Dim Arguments As String() = Argument.Substring(1).Split("&")
                 If Arguments Is Nothing OrElse Arguments.Count <= 0 Then Continue For
                 For Each Item As String In Arguments
-                    If InStr(Item, "=", CompareMethod.Binary) > 0 AndAlso String.Equals(Item.Substring(0, InStr(Item, "=", CompareMethod.Binary) - 1).Trim(), DesiredArgument, StringComparison.Ordinal) Then
-                        Dim ArgumentPosition As Integer = InStr(Item, "=", CompareMethod.Binary)
+                    Dim ArgumentPosition As Integer = InStr(Item, "=", CompareMethod.Binary)
+                    If ArgumentPosition > 0 AndAlso String.Equals(Item.Substring(0, ArgumentPosition - 1).Trim(), DesiredArgument, StringComparison.Ordinal) Then
                         ' InStr is 1-based, so this starts just after "=". For "USR=u1", InStr
                         ' gives 4 and Substring(4) gives "u1".
                         ArgumentReceived = Item.Substring(ArgumentPosition)
