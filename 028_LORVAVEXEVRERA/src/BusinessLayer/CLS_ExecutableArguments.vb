@@ -37,11 +37,11 @@ Namespace BusinessLayer
                         Dim args As String() = line.Substring(1).Split("&"c)
                         If Not args Is Nothing AndAlso args.Count > 0 Then
                             For Each arg In args
-                                If InStr(arg, "=") > 0 AndAlso String.Equals(arg.Substring(0, InStr(arg, "=") - 1).Trim(), DesiredArgument, StringComparison.Ordinal) Then
+                                Dim idx As Integer = InStr(arg, "=")
+                                If idx > 0 AndAlso String.Equals(arg.Substring(0, idx - 1).Trim(), DesiredArgument, StringComparison.Ordinal) Then
                                     ' InStr is 1-based, so idx also serves as the 0-based start
                                     ' just past "=". For example, "USR=ana" gives 4, and
                                     ' Substring(4) returns "ana".
-                                    Dim idx As Integer = InStr(arg, "=")
                                     argument = arg.Substring(idx)
                                     Return argument
                                 End If
