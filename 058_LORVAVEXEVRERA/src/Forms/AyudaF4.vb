@@ -202,9 +202,7 @@ Partial Public Class AyudaF4
                 AddHandler myTC.EnterDown, AddressOf FiltraDatos
 
                 tabla.GridColumnStyles.Add(myTC)
-                sf.Dispose()
-                g.Dispose()
-                Exit Sub
+                Exit For
             End If
         Next
         sf.Dispose()
