@@ -600,7 +600,6 @@ Public Class CLS_Email
                                 ' Releases the attachment streams before the next recipient's
                                 ' message opens the same files again.
                                 MailMessage.Attachments.Dispose()
-                                MailMessage.Dispose()
                             End If
 
                         Catch exRecipient As Exception
@@ -778,7 +777,6 @@ Public Class CLS_Email
                         End Using
 
                         MailMessage.Attachments.Dispose()
-                        MailMessage.Dispose()
                         End Using
                     End If
                 Else
