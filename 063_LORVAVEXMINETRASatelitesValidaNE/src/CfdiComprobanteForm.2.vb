@@ -395,14 +395,12 @@ Partial Public NotInheritable Class CfdiComprobanteForm
                             lPago.ComprobanteBookId = idComprobanteBook
                             lPago.ComprobanteId = idComprobante
                             lPago.UUID = lDetailCFD.UUID
-                            ' The history record is inserted only when PagaComprobante
-                            ' returned a positive result, as is the grid update below.
-                            If resultPagado > 0 Then lBalPago.Insert(lPago)
-
-                            ' The in-memory row is updated so the grid reflects the change without
-                            ' a reload: Pagado=1, Programada=1, and Estatus copied from the
-                            ' history record.
+                            ' The history record is inserted, and the in-memory row updated so the
+                            ' grid reflects the change without a reload, only when PagaComprobante
+                            ' returned a positive result: Pagado=1, Programada=1, and Estatus
+                            ' copied from the history record.
                             If resultPagado > 0 Then
+                                lBalPago.Insert(lPago)
                                 'Marca como pagado y programado
                                 CType(Me._gridSelection.GetSelectedRow(i2), DataRowView)("Pagado") = 1
                                 CType(Me._gridSelection.GetSelectedRow(i2), DataRowView)("Estatus") = lPago.Estatus
