@@ -101,7 +101,7 @@ Public Class CLS_ConfiguracionDAL : Inherits CLS_BaseDataObject
 
                     ' A null column, or any value that does not convert to True, gives False. This
                     ' pairs with the 1/0 that Insert and Update write.
-                    .SavePrepago = CBool(If(Not IsDBNull(drRow("SavePrePago")), If(CBool(drRow("SavePrePago")), 1, 0), 0))
+                    .SavePrepago = Not IsDBNull(drRow("SavePrePago")) AndAlso CBool(drRow("SavePrePago"))
 
                 End With
             End If
@@ -182,7 +182,7 @@ Public Class CLS_ConfiguracionDAL : Inherits CLS_BaseDataObject
                     .AutomaticSendToPrinterPagos = IIf(drRow("ImpresionAutoPagos").ToString.Trim.ToUpper = "SI", True, False)
 
                     ' Null gives False, matching the 1/0 stored by the writes.
-                    .SavePrepago = CBool(If(Not IsDBNull(drRow("SavePrePago")), If(CBool(drRow("SavePrePago")), 1, 0), 0))
+                    .SavePrepago = Not IsDBNull(drRow("SavePrePago")) AndAlso CBool(drRow("SavePrePago"))
 
                 End With
             End If
