@@ -1,4 +1,3 @@
-using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
@@ -21,15 +20,9 @@ namespace AuditaNET.Tests
             AuditaNETTests.Within(120, () =>
             {
                 program.SignIn();
-                using (var ticker = new Timer { Interval = 200 })
+                using (new DialogCloser())
                 using (var window = new AuditaNET.Forms.Articulo69.xANP200114())
                 {
-                    ticker.Tick += (s, e) =>
-                    {
-                        foreach (Form dialog in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
-                            dialog.Close();
-                    };
-                    ticker.Start();
                     window.Show();
                     Application.DoEvents();
                     window.TextEditID.Text = "A1";
