@@ -9,7 +9,6 @@ using DevExpress.XtraGrid;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Base;
 using DevExpress.XtraGrid.Views.Grid;
-using DevExpress.XtraGrid.Views.Grid.ViewInfo;
 using DevExpress.XtraLayout;
 using LORVAVEX.MINETRA.WinForms;
 
@@ -32,9 +31,8 @@ namespace AuditaNET.Forms.Paper
             bool answered = false;
             // Every data row of the view is visited, including rows of the same document that are
             // scrolled out of view or inside collapsed groups.
-            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
+            for (int rowHandle = 0; rowHandle < gridView.DataRowCount; rowHandle++)
             {
-                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -146,9 +144,8 @@ namespace AuditaNET.Forms.Paper
             int dias = 0;
             DialogResult dialogResult = DialogResult.None;
             bool answered = false;
-            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
+            for (int rowHandle = 0; rowHandle < gridView.DataRowCount; rowHandle++)
             {
-                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -240,9 +237,8 @@ namespace AuditaNET.Forms.Paper
             int focusedRowHandle = gridView.FocusedRowHandle;
             string docto = gridView.GetRowCellValue(focusedRowHandle, doctoColumn).ToString();
             bool isChecked = checkEdit.Checked;
-            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
+            for (int rowHandle = 0; rowHandle < gridView.DataRowCount; rowHandle++)
             {
-                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -288,9 +284,8 @@ namespace AuditaNET.Forms.Paper
             int focusedRowHandle = gridView.FocusedRowHandle;
             string docto = gridView.GetRowCellValue(focusedRowHandle, doctoColumn).ToString();
             bool isChecked = checkEdit.Checked;
-            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
+            for (int rowHandle = 0; rowHandle < gridView.DataRowCount; rowHandle++)
             {
-                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
@@ -338,9 +333,8 @@ namespace AuditaNET.Forms.Paper
             bool isChecked = checkEdit.Checked;
             DialogResult dialogResult = DialogResult.None;
             bool answered = false;
-            for (int dataRowIndex = 0; dataRowIndex < gridView.DataRowCount; dataRowIndex++)
+            for (int rowHandle = 0; rowHandle < gridView.DataRowCount; rowHandle++)
             {
-                int rowHandle = dataRowIndex;
                 bool isDataRow = gridView.IsDataRow(rowHandle);
                 if (isDataRow)
                 {
