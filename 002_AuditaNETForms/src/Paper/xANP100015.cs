@@ -237,10 +237,8 @@ namespace AuditaNET.Forms.Paper
         {
             if (SelectedInterval >= 0)
             {
-                try
+                using (TaskService tService = new TaskService())
                 {
-                    using (TaskService tService = new TaskService())
-                    {
                     TimeTrigger tTime = new TimeTrigger();
 
                     tTime.Repetition.Interval = TimeSpan.FromMinutes(SelectedInterval);
@@ -252,11 +250,6 @@ namespace AuditaNET.Forms.Paper
                         eAction.Path = filePath;
                     }
                     tService.AddTask(@"\Paper" + "\\" + NombreTarea, tTime, eAction, null, null, TaskLogonType.InteractiveToken);
-                    }
-                }
-                catch (Exception)
-                {
-                    throw;
                 }
             }
         }
