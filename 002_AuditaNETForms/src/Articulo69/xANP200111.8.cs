@@ -730,9 +730,6 @@ namespace AuditaNET.Forms.Articulo69
                     {
                         sw.Write(string.Format("{0} - [{1}] - {2}: {3}", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), TypeMessage, CONFIG.ProjectName, Description.Replace("\r\n", " ")));
                         sw.WriteLine();
-
-                        sw.Flush();
-                        sw.Close();
                     }
                 }
             }
