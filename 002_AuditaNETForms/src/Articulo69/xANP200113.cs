@@ -27,7 +27,6 @@ namespace AuditaNET.Forms.Articulo69
         DataRow SucursalAModificar;
         DataRow SucursalSeleccionada;
 
-        int TotalEmpresas = 0, TotalSucursales = 0;
         bool Guardado = true;
         public xANP200113()
         {
@@ -58,11 +57,6 @@ namespace AuditaNET.Forms.Articulo69
             gridViewEmpresas.ExpandAllGroups();
             gridViewSucursal.ExpandAllGroups();
             FormNameBarStaticItem.Caption = this.Name;
-
-            // These counts are the baseline that FormClosing compares against to decide whether to
-            // warn.
-            TotalEmpresas = dtEmpresas.Rows.Count;
-            TotalSucursales = dtSucursales.Rows.Count;
         }
 
         private void barButtonItemEmpresas_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
@@ -266,16 +260,13 @@ namespace AuditaNET.Forms.Articulo69
         }
         private void xANP200113_FormClosing(object sender, FormClosingEventArgs e)
         {
-            // si los grids tienen datos puede ser la primera vez, o se registraron cambios, el guardar es false
-            if (Guardado == false || dtEmpresas.Rows.Count > TotalEmpresas || dtEmpresas.Rows.Count < TotalEmpresas || dtSucursales.Rows.Count > TotalSucursales || dtSucursales.Rows.Count < TotalSucursales)
+            // si se registraron cambios sin guardar, el guardar es false
+            // no guardo deberemos preguntarle para salir o no 
+            if (Guardado == false)
             {
-                // no guardo deberemos preguntarle para salir o no 
-                if (Guardado == false)
+                if (MessageBox.Show("Desea salir sin guardar cambios", "Salir", MessageBoxButtons.YesNo) == DialogResult.No)
                 {
-                    if (MessageBox.Show("Desea salir sin guardar cambios", "Salir", MessageBoxButtons.YesNo) == DialogResult.No)
-                    {
-                        e.Cancel = true;
-                    }
+                    e.Cancel = true;
                 }
             }
         }
