@@ -190,9 +190,6 @@ namespace AuditaNET.Classes
                             if (versionComprobante != "4.0")
                             {
 
-                                UUIDFile = info.Substring(info.LastIndexOf(@"\") + 1, info.LastIndexOf(".") - info.LastIndexOf(@"\") - 1);
-                                UUIDActivo = UUIDFile;
-
                                 // The file was just read at 160, so this only triggers if it
                                 // vanished in between. The message blames the SAT download.
                                 if (!File.Exists(info))
