@@ -35,20 +35,19 @@ namespace AuditaNET.Classes
           string ids = null;
           foreach (DataRow row in dataTable.Rows)
           {
-            // The first non-empty UUID starts both lists, so an empty UUID at the start adds no
-            // leading comma to uuids, while its ID is still kept.
+            // The first non-empty UUID starts the list, so an empty UUID at the start adds no
+            // leading comma to uuids.
             if (string.IsNullOrEmpty(uuids))
             {
               uuids = row["UUID"].ToString();
-              ids = (ids == null ? "" : ids + ",") + string.Format("'{0}'", row["ID"].ToString().Replace("'", "''"));
             }
             else
             {
               uuids += string.Format(",{0}", row["UUID"].ToString());
-              // IDs are quoted with doubled single quotes because they are pasted straight into
-              // the IN clause of the update.
-              ids += string.Format(",'{0}'", row["ID"].ToString().Replace("'", "''"));
             }
+            // Every row's ID is kept, even one with an empty UUID. IDs are quoted with doubled
+            // single quotes because they are pasted straight into the IN clause of the update.
+            ids = (ids == null ? "" : ids + ",") + string.Format("'{0}'", row["ID"].ToString().Replace("'", "''"));
           }
           if (!string.IsNullOrEmpty(uuids))
           {
