@@ -1486,13 +1486,6 @@ namespace AuditaNET.Classes
                         path = string.Format("{0}\\{1}_{2}_C.csv", config.ExitososPath.ToString(), "DetalladoGlobal", RFCEmpresa);
                     }
                     CSVResumenPagos(Detalle, path, "D");
-
-
-
-                    if (this.LoadingSplash.IsSplashFormVisible == true)
-                    {
-                        this.LoadingSplash.CloseWaitForm();
-                    }
                 }
                 //Finalizamos el Archivo CSV
             }
