@@ -674,7 +674,6 @@ namespace AuditaNET.Classes
                                 using (FileStream outputFileStream = File.Create(iFilePath))
                                 {
                                     ZipFileStream.CopyTo(outputFileStream);
-                                    outputFileStream.Close();
                                 }
                                 /*****************************************************************************************/
                                 _Result.Add(new CLS_DescargaInfo()
@@ -763,7 +762,6 @@ namespace AuditaNET.Classes
                             using (FileStream outputFileStream = File.Create(iFilePath))
                             {
                                 ZipFileStream.CopyTo(outputFileStream);
-                                outputFileStream.Close();
                             }
                             /*****************************************************************************************/
                             _Result = new CLS_DescargaInfo()
