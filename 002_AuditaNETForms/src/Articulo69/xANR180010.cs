@@ -344,7 +344,8 @@ namespace AuditaNET.Forms.Articulo69
                         {
                             foreach (DataRow drSelected in adrSelected)
                             {
-                                if (Convert.ToBoolean(drSelected["IsAuditaNet"]))
+                                bool esSAT = Convert.ToBoolean(drSelected["IsAuditaNet"]);
+                                if (esSAT)
                                 {
                                     // SAT rows keep their own report and ID list, so a mixed
                                     // selection prints each row with the report chosen for its
@@ -358,7 +359,7 @@ namespace AuditaNET.Forms.Articulo69
 
                                 // A missing report definition aborts the whole preview before any
                                 // QR code is built.
-                                if ((Convert.ToBoolean(drSelected["IsAuditaNet"]) ? oReportInfoSAT : oReportInfo) == null)
+                                if ((esSAT ? oReportInfoSAT : oReportInfo) == null)
                                 {
                                     throw new Exception("No se ha encontrado el reporte.");
                                 }
@@ -366,7 +367,7 @@ namespace AuditaNET.Forms.Articulo69
                                 oGMaestraInfo.ID = Convert.ToInt32(drSelected["num_doc"]);
                                 // The selected IDs are joined into one comma-separated string, for
                                 // example 101, 205 and 317 become "101,205,317".
-                                if (Convert.ToBoolean(drSelected["IsAuditaNet"]))
+                                if (esSAT)
                                     strGMaestraIdsSAT = string.IsNullOrEmpty(strGMaestraIdsSAT) ? oGMaestraInfo.ID.ToString() : string.Format("{0},{1}", strGMaestraIdsSAT, oGMaestraInfo.ID);
                                 else
                                     strGMaestraIds = string.IsNullOrEmpty(strGMaestraIds) ? oGMaestraInfo.ID.ToString() : string.Format("{0},{1}", strGMaestraIds, oGMaestraInfo.ID);
