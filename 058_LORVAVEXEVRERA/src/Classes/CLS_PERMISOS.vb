@@ -51,26 +51,7 @@ Namespace Classes
     ''' </summary>
     Public Function Save(ByVal UserID As Integer) As Integer
         Try
-            Using cn As New SqlConnection(CONFIG.CONN_STRING_PASS)
-                cn.Open()
-                Using tr As SqlTransaction = cn.BeginTransaction()
-
-            'Primero borramos todos los permisos que tenga el usuario para poder hacer el merge
-            Dim ret As Integer = SqlHelper.ExecuteNonQuery("DELETE tb_user_rights where id_isit = " & Integer.Parse(Me.Sistema).ToString & _
-                                    " and id_user = " & UserID.ToString & " ", cn, tr)
-
-            ' Only flags 0 to 99 are written here; flag 100 is never stored by this loop.
-            For i As Integer = 0 To 99
-                If Permiso(i) = True Then
-                    ret = SqlHelper.ExecuteNonQuery("INSERT INTO tb_user_rights VALUES (" & UserID.ToString & "," & Integer.Parse(Sistema).ToString & "," & i.ToString & ", 1)", cn, tr)
-                End If
-            Next
-            tr.Commit()
-            ' This is the row count of the last statement run: the delete when no flag is on,
-            ' otherwise the last insert.
-            Return ret
-                End Using
-            End Using
+            Return SavePermisos(UserID, CONFIG.CONN_STRING_PASS)
         Catch ex As Exception
             MessageBox.Show("ERROR al guardar permisos " & ex.Message)
             Return 0
@@ -150,8 +131,8 @@ Namespace Classes
 
 #Region "Metodos Estaticos"
     ''' <summary>
-    ''' Works like Save but runs against the given connection string, using this instance's flags
-    ''' and Sistema.
+    ''' Save's work against the given connection string (Save passes the Pass database's), using
+    ''' this instance's flags and Sistema.
     ''' </summary>
     Public Function SavePermisos(ByVal UserID As Integer, ByVal ConexionStringsP As String) As Integer
         Try
@@ -162,12 +143,15 @@ Namespace Classes
             Dim ret As Integer = SqlHelper.ExecuteNonQuery("DELETE tb_user_rights where id_isit = " & Integer.Parse(Me.Sistema).ToString & _
                                 " and id_user = " & UserID.ToString & " ", cn, tr)
 
+            ' Only flags 0 to 99 are written here; flag 100 is never stored by this loop.
             For i As Integer = 0 To 99
                 If Permiso(i) = True Then
                     ret = SqlHelper.ExecuteNonQuery("INSERT INTO tb_user_rights VALUES (" & UserID.ToString & "," & Integer.Parse(Sistema).ToString & "," & i.ToString & ", 1)", cn, tr)
                 End If
             Next
             tr.Commit()
+            ' This is the row count of the last statement run: the delete when no flag is on,
+            ' otherwise the last insert.
             Return ret
                 End Using
             End Using
