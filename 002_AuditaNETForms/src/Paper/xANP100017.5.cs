@@ -286,6 +286,7 @@ namespace AuditaNET.Forms.Paper
                     Resumen.DtPrin =  Datataux;
 
                     Resumen.ShowDialog();
+                    Resumen.Dispose();
 
                     if (splashScreenManager1.IsSplashFormVisible)
                     {
@@ -473,9 +474,7 @@ namespace AuditaNET.Forms.Paper
                 ReporteComparativogridView.SelectAll();
                 Clipboard.Clear();
                 ReporteComparativogridView.CopyToClipboard();
-                CadenaCopiada = Clipboard.GetText(TextDataFormat.Text);
-                do { }
-                while (!Clipboard.ContainsText());
+                CadenaCopiada = Clipboard.ContainsText() ? Clipboard.GetText(TextDataFormat.Text) : string.Empty;
                 ExportarExcel2(ReporteComparativogridView);
                 ReporteComparativogridView.ClearSelection();
                 }
@@ -640,13 +639,14 @@ namespace AuditaNET.Forms.Paper
         /// </summary>
         public System.Data.DataSet GetExcel(string FileName, string Direccion, string NombreArchivo)
         {
+            string rutaArchivotemp = null;
             try
             {
 
                 bool iQ = true;
                 string nombrearchivoTemp = "Temp" + NombreArchivo;
                 string rutaArchivo = Path.Combine(Direccion, NombreArchivo);
-                string rutaArchivotemp = Path.Combine(Direccion, nombrearchivoTemp);
+                rutaArchivotemp = Path.Combine(Direccion, nombrearchivoTemp);
                 // The workbook is first resaved through Excel to a "Temp" copy in the same folder,
                 // and ClosedXML reads from that copy.
                 BorderTemp(rutaArchivo, rutaArchivotemp);
@@ -660,6 +660,8 @@ namespace AuditaNET.Forms.Paper
                     {
                         var ws = wb.Worksheet(ij);
                         var dt = new DataTable();
+                        iQ = true;
+                        int primeraColumna = 1;
                         foreach (IXLRow row in ws.Rows())
                         {
                             contador2 = contador2 + 1;
@@ -667,12 +669,16 @@ namespace AuditaNET.Forms.Paper
                             {
                                 contador2 = 12;
                             }
-                            // iQ is set once for the whole workbook, so only the very first row of
-                            // the first sheet is used as headers.
+                            // iQ is reset for each sheet, so the first row of every sheet is used
+                            // as headers.
                             if (iQ)
                             {
                                 foreach (IXLCell cell in row.Cells())
                                 {
+                                    if (dt.Columns.Count == 0)
+                                    {
+                                        primeraColumna = cell.Address.ColumnNumber;
+                                    }
                                     dt.Columns.Add(cell.Value.ToString());
                                 }
 
@@ -682,7 +688,7 @@ namespace AuditaNET.Forms.Paper
                             {
                                 dt.Rows.Add();
                                 int i = 0;
-                                foreach (IXLCell cell in row.Cells())
+                                foreach (IXLCell cell in row.Cells(primeraColumna, primeraColumna + dt.Columns.Count - 1))
                                 {
                                     if (File.Exists(rutaArchivotemp))
                                     { File.Delete(rutaArchivotemp); }
@@ -712,6 +718,11 @@ namespace AuditaNET.Forms.Paper
                 Console.WriteLine(message);
                 throw new Exception(message);
             }
+            finally
+            {
+                if (File.Exists(rutaArchivotemp))
+                { File.Delete(rutaArchivotemp); }
+            }
         }
 
         /// <summary>
@@ -721,13 +732,32 @@ namespace AuditaNET.Forms.Paper
         public void BorderTemp(string FileName, string FileDestino)
         {
             Excel.Application objApp;
-            Excel.Workbook objWorkbook;
+            Excel.Workbook objWorkbook = null;
             objApp = new Excel.Application();
-            objWorkbook = objApp.Workbooks.Open(FileName, 0, true, 5, "", "", true, Excel.XlPlatform.xlWindows, "\t", false, false, 0, true, 1, 0);
-            ((Excel.Worksheet)objWorkbook.ActiveSheet).Columns.AutoFit();
-            objWorkbook.SaveAs(FileDestino, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Excel.XlSaveAsAccessMode.xlNoChange, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing);
-            objApp.Workbooks.Close();
-            objApp.Quit();
+            try
+            {
+                objWorkbook = objApp.Workbooks.Open(FileName, 0, true, 5, "", "", true, Excel.XlPlatform.xlWindows, "\t", false, false, 0, true, 1, 0);
+                ((Excel.Worksheet)objWorkbook.ActiveSheet).Columns.AutoFit();
+                objWorkbook.SaveAs(FileDestino, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Excel.XlSaveAsAccessMode.xlNoChange, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing);
+                objApp.Workbooks.Close();
+            }
+            catch
+            {
+                if (objWorkbook != null)
+                {
+                    objWorkbook.Close(false);
+                }
+                throw;
+            }
+            finally
+            {
+                if (objWorkbook != null)
+                {
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(objWorkbook);
+                }
+                objApp.Quit();
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(objApp);
+            }
         }
 
         /// <summary>

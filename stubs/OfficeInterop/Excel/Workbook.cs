@@ -3,8 +3,11 @@ namespace Microsoft.Office.Interop.Excel
 {
     public class Workbook
     {
+        private readonly Application application;
+
         internal Workbook(Application application)
         {
+            this.application = application;
             Worksheets = new Sheets(application);
         }
 
@@ -42,6 +45,12 @@ namespace Microsoft.Office.Interop.Excel
                     target.Columns().AdjustToContents();
                 file.SaveAs(System.Convert.ToString(Filename));
             }
+        }
+
+        /// <summary>Closes the workbook, unsaved changes discarded.</summary>
+        public void Close(object SaveChanges = null, object Filename = null, object RouteWorkbook = null)
+        {
+            application.Workbooks.Remove(this);
         }
     }
 }

@@ -55,6 +55,11 @@ namespace Microsoft.Office.Interop.Excel
             return workbook;
         }
 
+        internal void Remove(Workbook workbook)
+        {
+            items.Remove(workbook);
+        }
+
         /// <summary>Closes every workbook, unsaved changes discarded.</summary>
         public void Close()
         {
