@@ -113,6 +113,7 @@ namespace AuditaNET.Forms.Paper
                         }
                         else
                         {
+                            FileDocType = DocType.VACIO;
                             _ = MessageBox.Show("La estructura de la tabla del archivo (.xlsx) no coincide con el formato requerido", "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
                     }
@@ -185,6 +186,7 @@ namespace AuditaNET.Forms.Paper
                         }
                         else
                         {
+                            FileDocType = DocType.VACIO;
                             _ = MessageBox.Show("La estructura de la tabla del archivo (.xlsx) no coincide con el formato requerido", "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
                     }
@@ -323,7 +325,8 @@ namespace AuditaNET.Forms.Paper
 
             //Se agrega columna que determina el tipo de proveedor
             //TresCaracteres y CuatroCaracteres
-            _ = TableProveedores.Columns.Add("Tipo");
+            if (!TableProveedores.Columns.Contains("Tipo"))
+                _ = TableProveedores.Columns.Add("Tipo");
 
             //Se hace la importacion de registros
             foreach (DataRow Row in TableProveedores.Rows)
@@ -459,15 +462,14 @@ namespace AuditaNET.Forms.Paper
 
         public DataSet GetExcel(string FileName, string Direccion, string NombreArchivo)
         {
+            string FileCopy = "Temp" + NombreArchivo;
+            string OldFile = Path.Combine(Direccion, NombreArchivo);
+            string FileTemp = Path.Combine(Direccion, FileCopy);
             try
             {
-                // This flag is set once for the whole workbook, not per sheet, so only the first
-                // row of the first worksheet supplies column names and every later row, on any
-                // sheet, is added as data.
+                // This flag is reset for each worksheet, so the first row of every sheet supplies
+                // its column names and every later row is added as data.
                 bool IsTableColumns = true;
-                string FileCopy = "Temp" + NombreArchivo;
-                string OldFile = Path.Combine(Direccion, NombreArchivo);
-                string FileTemp = Path.Combine(Direccion, FileCopy);
 
                 //Agregar borde a Templates
                 BorderTemp(OldFile, FileTemp);
@@ -485,6 +487,7 @@ namespace AuditaNET.Forms.Paper
                     {
                         IXLWorksheet WSheet = workBook.Worksheet(CurrentSheet);
                         DataTable Tabla = new();
+                        IsTableColumns = true;
 
                         //recorrer las lineas de la hoja
                         foreach (IXLRow Linea in WSheet.Rows())
@@ -538,6 +541,11 @@ namespace AuditaNET.Forms.Paper
                 Console.WriteLine(Msx);
                 throw new Exception(Msx);
             }
+            finally
+            {
+                if (File.Exists(FileTemp))
+                    File.Delete(FileTemp);
+            }
         }
 
         /// <summary>
@@ -548,40 +556,56 @@ namespace AuditaNET.Forms.Paper
         public void BorderTemp(string FileName, string FileDestino)
         {
             ExcelApp ExcelApplication = new ExcelApp();
-            Microsoft.Office.Interop.Excel.Workbook WorkBook = ExcelApplication.Workbooks.Open(FileName);
-            Excel.Worksheet _oSheet = (Excel.Worksheet)WorkBook.ActiveSheet;
-            Excel.Range _oRange, _LastRange;
-
-            //Numero total de filas y columnas
-            int TotalRow = _oSheet.UsedRange.Rows.Count;
-            int TotalCol = _oSheet.UsedRange.Columns.Count;
-
-            ExcelApplication.Visible = false;
-
-            //Establecer linea a cada celda
-            for (int i = 0; i < TotalRow; i++)
+            Microsoft.Office.Interop.Excel.Workbook WorkBook = null;
+            Excel.Worksheet _oSheet = null;
+            try
             {
-                _oRange = _oSheet.Cells[i + 1, 1];
-                _LastRange = _oSheet.Cells[i + 1, TotalCol];
+                WorkBook = ExcelApplication.Workbooks.Open(FileName);
+                _oSheet = (Excel.Worksheet)WorkBook.ActiveSheet;
+                Excel.Range _oRange, _LastRange;
 
-                _oSheet.Range[_oRange, _LastRange].Cells.Borders.LineStyle = Excel.XlLineStyle.xlContinuous;
+                //Numero total de filas y columnas
+                int TotalRow = _oSheet.UsedRange.Rows.Count;
+                int TotalCol = _oSheet.UsedRange.Columns.Count;
 
-                // Actualizar mensaje de espera
-                splashScreenManager1.SetWaitFormDescription($@"{i + 1}...{TotalRow}");
+                ExcelApplication.Visible = false;
+
+                //Establecer linea a cada celda
+                for (int i = 0; i < TotalRow; i++)
+                {
+                    _oRange = _oSheet.Cells[i + 1, 1];
+                    _LastRange = _oSheet.Cells[i + 1, TotalCol];
+
+                    _oSheet.Range[_oRange, _LastRange].Cells.Borders.LineStyle = Excel.XlLineStyle.xlContinuous;
+
+                    // Actualizar mensaje de espera
+                    splashScreenManager1.SetWaitFormDescription($@"{i + 1}...{TotalRow}");
+                }
+
+                //Letras en negritas en la primera fila
+                _oSheet.Rows[1].Font.Bold = 1;
+                //Centrar letras
+                _oSheet.Rows[1].HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter;
+                //Anchura de las columnas
+                _oSheet.Columns.AutoFit();
+
+                // SaveAs must succeed before GetExcel opens FileDestino; closing the workbook and
+                // quitting Excel below release the Excel process that holds the file.
+                WorkBook.SaveAs(FileDestino);
             }
-
-            //Letras en negritas en la primera fila
-            _oSheet.Rows[1].Font.Bold = 1;
-            //Centrar letras
-            _oSheet.Rows[1].HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter;
-            //Anchura de las columnas
-            _oSheet.Columns.AutoFit();
-
-            // SaveAs must succeed before GetExcel opens FileDestino; Workbooks.Close and Quit
-            // release the Excel process that holds the file.
-            WorkBook.SaveAs(FileDestino);
-            ExcelApplication.Workbooks.Close();
-            ExcelApplication.Quit();
+            finally
+            {
+                if (WorkBook != null)
+                    WorkBook.Close(false);
+                ExcelApplication.Workbooks.Close();
+                ExcelApplication.Quit();
+                if (_oSheet != null && Marshal.IsComObject(_oSheet))
+                    _ = Marshal.ReleaseComObject(_oSheet);
+                if (WorkBook != null && Marshal.IsComObject(WorkBook))
+                    _ = Marshal.ReleaseComObject(WorkBook);
+                if (Marshal.IsComObject(ExcelApplication))
+                    _ = Marshal.ReleaseComObject(ExcelApplication);
+            }
         }
 
         /// <summary>
@@ -618,17 +642,17 @@ namespace AuditaNET.Forms.Paper
         }
 
         /// <summary>
-        /// Classifies a tax ID by pattern: three or four letters (A-Z, Ñ, &amp;), a six-digit
-        /// YYMMDD date with month 01-12 and day 01-31, then three more characters. Any match, with
-        /// three or four letters, returns CuatroCaracteres; every other value, including an empty
-        /// string or lowercase letters, returns TresCaracteres. An empty string is returned only if
+        /// Classifies a tax ID by pattern: four letters (A-Z, Ñ, &amp;), a six-digit YYMMDD date
+        /// with month 01-12 and day 01-31, then three more characters. A match returns
+        /// CuatroCaracteres; every other value, including a three-letter ID, an empty string or
+        /// lowercase letters, returns TresCaracteres. An empty string is returned only if
         /// the regex throws.
         /// </summary>
         private string ValidarTipoRFCProveedor(string RFC)
         {
             try
             {
-                Regex Expresion = new("^([A-ZÑ&]{3,4}([0-9]{2})(0[1-9]|1[0-2])(0[1-9]|1[0-9]|2[0-9]|3[0-1])[A-Z|\\d]{3})$");
+                Regex Expresion = new("^([A-ZÑ&]{4}([0-9]{2})(0[1-9]|1[0-2])(0[1-9]|1[0-9]|2[0-9]|3[0-1])[A-Z|\\d]{3})$");
                 if (Expresion.IsMatch(RFC))
                 {
                     return CLS_PProveedores_Info.TiposRFCP.CuatroCaracteres.ToString();
