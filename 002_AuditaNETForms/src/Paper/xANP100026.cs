@@ -60,6 +60,8 @@ namespace AuditaNET.Forms.Paper
 
         string FechaFin = string.Empty;
 
+        string TipoDocumento = string.Empty;
+
         #endregion
 
         #region " Constructor "
@@ -85,8 +87,7 @@ namespace AuditaNET.Forms.Paper
         }       
 
         /// <summary>
-        /// Deletes every record in the searched date range for the document type currently selected
-        /// in the combo.
+        /// Deletes every record in the searched date range for the document type of the last search.
         /// </summary>
         private void EliminarbarButtonItem_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
         {            
@@ -98,9 +99,8 @@ namespace AuditaNET.Forms.Paper
                 "Eliminar", MessageBoxButtons.YesNo) == DialogResult.Yes)
                 {
                     CLS_Paper_BAL rSAP = new CLS_Paper_BAL();
-                    // The dates come from the last search, but the type is read from the combo at
-                    // the moment of deletion.
-                    rSAP.EliminarSAPbyIntervalosDocumentCode(FechaInicio, FechaFin, TipoComboBoxEdit.Text);
+                    // The dates and the type come from the last search.
+                    rSAP.EliminarSAPbyIntervalosDocumentCode(FechaInicio, FechaFin, TipoDocumento);
                     MessageBox.Show("Lista de Registros SAP Eliminados,",
                         "Eliminar", MessageBoxButtons.OK);
                     // The grid keeps showing the deleted rows until the next search replaces its
@@ -124,6 +124,7 @@ namespace AuditaNET.Forms.Paper
             // settings.
             FechaInicio = string.IsNullOrEmpty(FHAINIDateEdit.Text) ? "" : FHAINIDateEdit.DateTime.ToString("yyyy/MM/dd");
             FechaFin = string.IsNullOrEmpty(FHAFINDateEdit.Text) ? "" : FHAFINDateEdit.DateTime.ToString("yyyy/MM/dd");
+            TipoDocumento = TipoComboBoxEdit.Text;
 
             // The returned table is bound straight to the grid. Its column names must match the
             // FieldName values of the grid columns, or those columns stay blank.
