@@ -188,6 +188,7 @@ namespace AuditaNET.Forms.Paper
                     Form.gridViewDetalles.ExpandAllGroups();
 
                     Form.ShowDialog();
+                    Form.Dispose();
 
                     // The splash is closed here only if the detail form did not already close it.
                     if (splashScreenManager1.IsSplashFormVisible)
@@ -221,15 +222,20 @@ namespace AuditaNET.Forms.Paper
         {
             if (bEnableEvents)
             {
-                // Export has no try/catch, so an exception from CLS_Excel leaves bEnableEvents
-                // false and the cursor stuck on wait.
+                // Export runs in try/finally, so bEnableEvents and the cursor are restored even
+                // when CLS_Excel throws.
                 bEnableEvents = false;
                 Cursor = Cursors.WaitCursor;
 
-                CLS_Excel.ExportAndOpenExcelFile(ResultpivotGridControl);
-
-                bEnableEvents = true;
-                Cursor = Cursors.Default;
+                try
+                {
+                    CLS_Excel.ExportAndOpenExcelFile(ResultpivotGridControl);
+                }
+                finally
+                {
+                    bEnableEvents = true;
+                    Cursor = Cursors.Default;
+                }
             }
         }
 
@@ -292,6 +298,7 @@ namespace AuditaNET.Forms.Paper
                     Form.gridViewDetalles.ExpandAllGroups();
 
                     Form.ShowDialog();
+                    Form.Dispose();
 
                     if (splashScreenManager1.IsSplashFormVisible)
                     {
