@@ -98,10 +98,15 @@ namespace AuditaNET.Forms.Paper
                         bEnableEvents = false;
                         Cursor = Cursors.WaitCursor;
 
-                        ExportToExceltoPdf(SFD.FileName, gridViewDetalles, false);
-
-                        bEnableEvents = true;
-                        Cursor = Cursors.Default;
+                        try
+                        {
+                            ExportToExceltoPdf(SFD.FileName, gridViewDetalles, false);
+                        }
+                        finally
+                        {
+                            bEnableEvents = true;
+                            Cursor = Cursors.Default;
+                        }
                     }
                 }
 
