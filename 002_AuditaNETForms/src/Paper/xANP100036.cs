@@ -130,7 +130,7 @@ namespace AuditaNET.Forms.Paper
                     MessageBox.Show("Importacion Cancelada", "Importar", MessageBoxButtons.OK);
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
                 if (splashScreenManager1.IsSplashFormVisible)
                 {
@@ -139,6 +139,7 @@ namespace AuditaNET.Forms.Paper
                 }
                 bEnableEvents = true;
                 Cursor = System.Windows.Forms.Cursors.Default;
+                MessageBox.Show("No ha sido posible completar la importacion: " + ex.Message, "Importar", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -283,8 +284,8 @@ namespace AuditaNET.Forms.Paper
                         ds.Tables.Add(dt);
                     }
 
-                    // The temporary copy is removed only after every sheet is read; if reading
-                    // throws, the copy stays on disk.
+                    // The temporary copy is removed after every sheet is read; if reading
+                    // throws, the finally block removes it.
                     if (File.Exists(ArchivoTemporal))
                     {
                         File.Delete(ArchivoTemporal);
@@ -302,6 +303,14 @@ namespace AuditaNET.Forms.Paper
 
                 System.Console.WriteLine(Args);
                 throw new System.Exception(Args);
+            }
+            finally
+            {
+                var ArchivoTemp = Path.Combine(Direccion, "Temp" + NombreArchivo);
+                if (File.Exists(ArchivoTemp))
+                {
+                    File.Delete(ArchivoTemp);
+                }
             }
         }
 
