@@ -139,6 +139,7 @@ namespace AuditaNET.Forms.SATProcess
                         if (Login)
                         {
                             SesionPage = true;
+                            StepNumber = 0;
                         }
                     }
 
@@ -146,9 +147,11 @@ namespace AuditaNET.Forms.SATProcess
                     // a retry.
                     if (PreviousStep == StepNumber)
                     {
+                        sleep.Stop();
                         StepNumber = -1;
                         throw new Exception("No se ha podido iniciar sesión [PreviousStep == StepNumber]");
                     }
+                    PreviousStep = StepNumber;
                 }
             }
             catch (Exception ex)
@@ -216,6 +219,7 @@ namespace AuditaNET.Forms.SATProcess
         {
             // The temporary .cer and .key files are deleted on every close path, whether it ends
             // in success, error or timeout.
+            WaitTimer.Stop();
             DeleteCerKey();
         }
         #endregion
