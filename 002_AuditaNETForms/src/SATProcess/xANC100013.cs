@@ -100,18 +100,21 @@ namespace AuditaNET.Forms.SATProcess
                     // it. The password login page waits 5 s before the e.Firma button is clicked.
                     if (e.Url.ToString().Contains(PortalSATcontrasena))
                     {
+                        PreviousStep = StepNumber;
                         StepNumber = 1;
                         sleep.Interval = 5000;
                         sleep.Start();
                     }
                     else if (e.Url.ToString().Contains(PortalSATeFirma))
                     {
+                        PreviousStep = StepNumber;
                         StepNumber = 2;
                         sleep.Interval = 1000;
                         sleep.Start();
                     }
                     else if (e.Url.ToString().Equals(PortalSATsesion))
                     {
+                        PreviousStep = StepNumber;
                         StepNumber = 3;
                         sleep.Interval = 1000;
                         sleep.Start();
@@ -229,6 +232,7 @@ namespace AuditaNET.Forms.SATProcess
             DeleteCerKey();
             CloseSplash();
             TimeForLogIn.Stop();
+            sleep.Stop();
         }
 
         #region [ eFirmaLogin ]
@@ -475,6 +479,7 @@ namespace AuditaNET.Forms.SATProcess
                 // The manager is disposed on close. It is only created again if MessageToSplash is
                 // called after this.
                 splash.Dispose();
+                splash = null;
             }
         }
         #endregion 
