@@ -85,12 +85,12 @@ namespace AuditaNET.Forms.SATProcess
 
                 // The general configuration must have a saved Id and a SAT password before any
                 // portal work starts.
-                if (CLS_SATProcess.GeneralConfig.Id <= 0)
+                else if (CLS_SATProcess.GeneralConfig.Id <= 0)
                 {
                     Valido = false;
                 }
 
-                if (string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT))
+                else if (string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT))
                 {
                     Valido = false;
                 }
@@ -174,6 +174,7 @@ namespace AuditaNET.Forms.SATProcess
                             {
                                 LoggedIn = false;
                             }
+                            LoginForm.Dispose();
                             if (LoggedIn == false && Attempt == 3)
                             {
                                 throw new Exception("No se pudo iniciar sesión en SAT");
@@ -261,6 +262,7 @@ namespace AuditaNET.Forms.SATProcess
             }
             catch (Exception ex)
             {
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                 Close();
             }
         }
@@ -417,8 +419,8 @@ namespace AuditaNET.Forms.SATProcess
                     return;
                 }
                 // Being sent to either of these login pages means the portal session ended.
-                // Throwing lets the catch block set SearchFailed, so the finally block stops the
-                // search and still shows results for what was already found.
+                // While the search runs, throwing lets the catch block set SearchFailed, so the
+                // finally block stops the search and still shows results for what was already found.
                 if (SatBrowserHide.Url.ToString().Contains("https://cfdiau.sat.gob.mx/nidp/lofc.jsp") || SatBrowserHide.Url.ToString().Contains("https://cfdiau.sat.gob.mx/nidp/wsfed/ep?id=SATUPCFDiCon"))
                 {
                     throw new Exception("La sesión con el SAT expiró, el SAT no respondió.");
@@ -455,6 +457,10 @@ namespace AuditaNET.Forms.SATProcess
             }
             catch (Exception ex)
             {
+                if (CLS_SATProcess.CurrentStep == CLS_SATProcess.SATStep.OnlyRefresh)
+                {
+                    return;
+                }
                 CLS_SATProcess.CurrentStep = CLS_SATProcess.SATStep.SearchFailed;
                 CLS_SATProcess.CurrentSettings.Comments = ex.Message;
             }
@@ -654,17 +660,16 @@ namespace AuditaNET.Forms.SATProcess
                         string PathRecibidas = System.IO.Path.Combine(System.IO.Path.GetFullPath(CLS_SATProcess.GeneralConfig.FolderFacturasRecibidas), CLS_SATProcess.CurrentSettings.Id.ToString());
                         // The downloaded XML folders are removed only when the process can no
                         // longer be retried, so a resumable import keeps its files.
-                        // Directory.Delete without the recursive flag removes only empty folders.
                         // Any failure is ignored so that the report and the close still run.
                         if (CLS_SATProcess_DAL.CanRetryProcess(CLS_SATProcess.CurrentSettings.Id) == false)
                         {
                             if (Directory.Exists(PathEmitidas))
                             {
-                                Directory.Delete(PathEmitidas);
+                                Directory.Delete(PathEmitidas, true);
                             }
                             if (Directory.Exists(PathRecibidas))
                             {
-                                Directory.Delete(PathRecibidas);
+                                Directory.Delete(PathRecibidas, true);
                             }
                         }
                     }
@@ -721,6 +726,10 @@ namespace AuditaNET.Forms.SATProcess
             if (disposing && (components != null))
             {
                 components.Dispose();
+            }
+            if (disposing && (SatBrowserHide != null))
+            {
+                SatBrowserHide.Dispose();
             }
             base.Dispose(disposing);
         }
