@@ -66,8 +66,8 @@ namespace AuditaNET.Forms.SATProcess
             isValid = true;
 
             if (CLS_SATProcess.GeneralConfig == null) isValid = false;
-            if (CLS_SATProcess.GeneralConfig.Id <= 0) isValid = false;
-            if (string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT)) isValid = false;
+            else if (CLS_SATProcess.GeneralConfig.Id <= 0) isValid = false;
+            else if (string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT)) isValid = false;
 
             if (!isValid)
             {
@@ -100,7 +100,7 @@ namespace AuditaNET.Forms.SATProcess
                     xANC100012 frm = new xANC100012();
                     frm.ShowDialog();
                     if (!string.IsNullOrEmpty(frm.ErrorMessage)) MessageBox.Show(frm.ErrorMessage);
-                    if (frm.WebBrowserSAT == null) Close();
+                    if (frm.WebBrowserSAT == null) { Close(); return; }
                 }
                 else
                 {
@@ -590,8 +590,8 @@ namespace AuditaNET.Forms.SATProcess
                         // during deletion are ignored so the process can still finish.
                         if (!CLS_SATProcess_DAL.CanRetryProcess(CLS_SATProcess.CurrentSettings.Id))
                         {
-                            if (System.IO.Directory.Exists(route1)) System.IO.Directory.Delete(route1);
-                            if (System.IO.Directory.Exists(route2)) System.IO.Directory.Delete(route2);
+                            if (System.IO.Directory.Exists(route1)) System.IO.Directory.Delete(route1, true);
+                            if (System.IO.Directory.Exists(route2)) System.IO.Directory.Delete(route2, true);
                         }
                     }
                     catch { }
