@@ -151,9 +151,11 @@ namespace AuditaNET.Forms.SATProcess
                                 }                               
                             }
                         }                        
+                        string loginError = _xANC100013.ErrorMessage;
+                        _xANC100013.Dispose();
                         if (!canClose && attempt == 3)
                         {                            
-                            SendMailLoginFail(_xANC100013.ErrorMessage);
+                            SendMailLoginFail(loginError);
                             throw new Exception("No se pudo iniciar sesión en SAT");
                         }
                         if (canClose)
@@ -191,8 +193,13 @@ namespace AuditaNET.Forms.SATProcess
                     this.StartBarButtonItem.PerformClick();
                 }
             }
-            catch(Exception)
+            catch(Exception ex)
             {
+                Trace.TraceError(ex.ToString());
+                if (!IsAuto)
+                {
+                    MessageBox.Show(string.Format("Error al cargar el formulario.{1}Error: {0}", ex.Message, "\n"), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                }
                 this.Close();
             }
         }
@@ -536,7 +543,7 @@ namespace AuditaNET.Forms.SATProcess
 
         /// <summary>
         /// Goes through the documents still in process and collects those to be marked cancelled.
-        /// Any failure is swallowed, and the splash is always closed.
+        /// Any failure is logged and, in interactive runs, shown, and the splash is always closed.
         /// </summary>
         private void CancellValidInProcess()
         {
@@ -565,8 +572,13 @@ namespace AuditaNET.Forms.SATProcess
                     LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATProcess.CLS_SATProcess_DAL.SetStatusByUUIDs(UUIDsToChange, "Estatus inconsistente por SAT");
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                Trace.TraceError(ex.ToString());
+                if (!IsAuto)
+                {
+                    MessageBox.Show(string.Format("Error al validar comprobantes en proceso.{1}Error: {0}", ex.Message, "\n"), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                }
 
             }
             finally
