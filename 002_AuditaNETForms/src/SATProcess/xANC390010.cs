@@ -133,9 +133,10 @@ namespace AuditaNET.Forms.SATProcess
                                     hasError = false;
                                 }
                             }
+                            form.Dispose();
 
-                            // The third failed attempt throws. The outer catch then closes the
-                            // form without a message.
+                            // The third failed attempt throws. The outer catch then shows the
+                            // message and closes the form.
                             if (!hasError && attempt == 3)
                             {
                                 throw (new Exception("No se pudo iniciar sesión en SAT"));
@@ -182,8 +183,9 @@ namespace AuditaNET.Forms.SATProcess
                     StartBarButtonItem.PerformClick();
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 this.Close();
             }
         }
@@ -482,6 +484,7 @@ namespace AuditaNET.Forms.SATProcess
                 string errMessage = string.Empty;
 
                 var gMaestraInfo = new CLS_gMaestraInfo();
+                bool rowAdded = false;
 
                 try
                 {
@@ -489,6 +492,7 @@ namespace AuditaNET.Forms.SATProcess
                     // entry then carries that object's ID, Origen and uuid.
                     gMaestraInfo = SATProc.GetMaestraFromMetadata(drCFDI);
                     importarCFDISAT.AddRowToImported(gMaestraInfo);
+                    rowAdded = true;
 
                     gMaestraInfo.ID = gMaestraSAT.SaveMetadata(gMaestraInfo);
 
@@ -507,6 +511,11 @@ namespace AuditaNET.Forms.SATProcess
                     // Error text is capped at 1000 characters with "..." before it goes into the
                     // log and the result table.
                     errMessage = Funciones.StringLimit(ex.Message, 1000, "...");
+                    if (!rowAdded)
+                    {
+                        gMaestraInfo.uuid = drCFDI["UUID"].ToString();
+                        importarCFDISAT.AddRowToImported(gMaestraInfo);
+                    }
                 }
                 finally
                 {
