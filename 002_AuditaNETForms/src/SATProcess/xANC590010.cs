@@ -99,8 +99,7 @@ namespace AuditaNET.Forms.SATProcess
             UUIDRecibidostextEdit.Enabled = false;
 
             // Auto mode uses its own login form, and the portal browser it exposes decides whether
-            // to carry on. Close here does not return, so the lines after it still run on a form
-            // that is closing.
+            // to carry on. Without a browser the form closes and Load stops there.
             if (IsAuto)
             {
                 xANC100012 f = new xANC100012();
@@ -109,7 +108,10 @@ namespace AuditaNET.Forms.SATProcess
                     MessageBox.Show(f.ErrorMessage);
                 // en el login se puede llamar al close porque lo llamo desde este mismo form
                 if (f.WebBrowserSAT == null)
+                {
                     Close();
+                    return;
+                }
             }
             else
             {
@@ -255,16 +257,16 @@ namespace AuditaNET.Forms.SATProcess
             if (ReceivedCheckEdit.Checked)
                 CLS_SATProcess.AddCFDIType(CLS_SATProcess.CFDIType.Received);
 
-            // Only 36-character items are queued, which is the length of a hyphenated UUID. Items
-            // with spaces around them, or that are empty after a trailing comma, are silently
+            // Items are trimmed, and only 36-character ones are queued, which is the length of a
+            // hyphenated UUID. Items that are empty after a trailing comma are silently
             // skipped.
             foreach (String uuid in UUIDEmitidostextEdit.Text.Split(','))
-                if (uuid.Length == 36)
-                    CLS_SATProcess.AddUUID(uuid, CLS_SATProcess.CFDIType.Invoice);
+                if (uuid.Trim().Length == 36)
+                    CLS_SATProcess.AddUUID(uuid.Trim(), CLS_SATProcess.CFDIType.Invoice);
 
             foreach (String uuid in UUIDRecibidostextEdit.Text.Split(','))
-                if (uuid.Length == 36)
-                    CLS_SATProcess.AddUUID(uuid, CLS_SATProcess.CFDIType.Received);
+                if (uuid.Trim().Length == 36)
+                    CLS_SATProcess.AddUUID(uuid.Trim(), CLS_SATProcess.CFDIType.Received);
 
             SATProgress = new AuditaNET.Controls.ctrlProgress(CLS_SATProcess.CurrentSettings.Id, CLS_SATProcess.CurrentSettings.InitialDate, CLS_SATProcess.CurrentSettings.FinalDate);
             SATProgress.Dock = DockStyle.Top;
@@ -436,16 +438,13 @@ namespace AuditaNET.Forms.SATProcess
                         var folderEmitidas = System.IO.Path.Combine(System.IO.Path.GetFullPath(CLS_SATProcess.GeneralConfig.FolderFacturasEmitidas), CLS_SATProcess.CurrentSettings.Id.ToString());
                         var folderRecibidas = System.IO.Path.Combine(System.IO.Path.GetFullPath(CLS_SATProcess.GeneralConfig.FolderFacturasRecibidas), CLS_SATProcess.CurrentSettings.Id.ToString());
                         // The per-process folders are kept while the process can still be retried,
-                        // because a retry reads the downloaded files from them. Directory.Delete
-                        // without the recursive flag fails on a folder that still has files. That
-                        // failure is swallowed by the empty catch below, so such a folder stays on
-                        // disk.
+                        // because a retry reads the downloaded files from them.
                         if (!CLS_SATProcess_DAL.CanRetryProcess(CLS_SATProcess.CurrentSettings.Id)) {
                             if (System.IO.Directory.Exists(folderEmitidas))
-                                System.IO.Directory.Delete(folderEmitidas);
+                                System.IO.Directory.Delete(folderEmitidas, true);
 
                             if (System.IO.Directory.Exists(folderRecibidas))
-                                System.IO.Directory.Delete(folderRecibidas);
+                                System.IO.Directory.Delete(folderRecibidas, true);
                         }
 
                     }
