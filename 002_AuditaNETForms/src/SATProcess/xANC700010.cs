@@ -49,6 +49,7 @@ namespace AuditaNET.Forms.SATProcess
             {
                 #region "Login"
                 //Funcion para Logearse en Satws
+                if (this.NumMesAtras > 0 || this.NumYearAtras > 0) IsAuto = true;
                 Login();
                 #endregion
 
@@ -113,8 +114,8 @@ namespace AuditaNET.Forms.SATProcess
                     this.AnioComboBoxEdit.EditValue = DateTime.Now.Year;
                     // AddMonths can cross into the previous year while the year stays current. For
                     // example, in January with 2 months back, the start month is 11.
-                    this.MesInicialComboBoxEdit.EditValue = DateTime.Now.AddMonths(this.NumMesAtras * -1).Month;
-                    this.MesFinalComboBoxEdit.EditValue = DateTime.Now.Month;
+                    this.MesInicialComboBoxEdit.SelectedIndex = DateTime.Now.AddMonths(this.NumMesAtras * -1).Month - 1;
+                    this.MesFinalComboBoxEdit.SelectedIndex = DateTime.Now.Month - 1;
                 }
                 #endregion
 
@@ -146,9 +147,9 @@ namespace AuditaNET.Forms.SATProcess
         {
             try
             {
-                // This flag blocks a second click while a run is in progress. It is cleared only
-                // by the ERROR and FINISHED callbacks, so any path that stops without firing one
-                // of them leaves the button inert.
+                // This flag blocks a second click while a run is in progress. It is cleared by
+                // the ERROR and FINISHED callbacks, or here when the run stops before reaching
+                // them.
                 if (bEnableEvents)
                 {
                     bEnableEvents = false;
@@ -179,14 +180,20 @@ namespace AuditaNET.Forms.SATProcess
                         PanelProcessLayoutControlGroup.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always;
                         ProgramMessageBarStaticItem.Caption = "Realizando busqueda...";
                         SearchData();
+                        if (dtResult == null) return;
                         ProgramMessageBarStaticItem.Caption = "Descargando archivos...";
                         LoadingSplash.Show("Por favor, espere un momento...", "Realizando descarga");
                         DownloadFiles();
+                    }
+                    else
+                    {
+                        bEnableEvents = true;
                     }
                 }
             }
             catch (Exception ex)
             {
+                bEnableEvents = true;
                 // Esconder ventana
                 if (LoadingSplash.Visible)
                     LoadingSplash.Hide();
@@ -289,6 +296,7 @@ namespace AuditaNET.Forms.SATProcess
                 // Habilitar busqueda
                 CriterioGroupControl.Enabled = true;
                 StepsProgressBarControl.Increment(0);
+                dtResult = null;
                 // Search errors are sent through the callback as "ERROR" rather than thrown, so
                 // they reach the same handler that re-enables the criteria and the button.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = ex.Message });
@@ -364,6 +372,7 @@ namespace AuditaNET.Forms.SATProcess
                             // instead of retrying.
                             if (Login.isClosedByUser)
                             {
+                                Login.Dispose();
                                 Application.Exit();
                                 break;
                             }
@@ -371,6 +380,7 @@ namespace AuditaNET.Forms.SATProcess
                             {
                                 // Guardar intentos
                                 Intentos = Intentos + 1;
+                                Login.Dispose();
                             }
                         }
                         else
@@ -389,6 +399,7 @@ namespace AuditaNET.Forms.SATProcess
                     }
                     catch
                     {
+                        if (Intentos >= 3) throw;
                     }
                 }
 
