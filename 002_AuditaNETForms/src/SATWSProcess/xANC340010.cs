@@ -66,10 +66,10 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			String Mensaje = String.Empty;
 
-			if (String.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+			if (String.IsNullOrEmpty(Convert.ToString(InicialDateEdit.EditValue)))
 			{	Mensaje = "Falta capturar la fecha inicial";	}
 
-			if (String.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+			if (String.IsNullOrEmpty(Convert.ToString(FinalDateEdit.EditValue)))
 			{	Mensaje = "Falta capturar la fecha final";	}
 
 			if (DateTime.Compare(InicialDateEdit.DateTime, FinalDateEdit.DateTime) > 0)
@@ -187,6 +187,7 @@ namespace AuditaNET.Forms.SATWSProcess
 					process.StartInfo.Arguments = ArgsParam;
 					process.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
 					process.Start();
+					process.Dispose();
 				}		
 			}
 		}
@@ -208,6 +209,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				if (splash.IsSplashFormVisible)
 				{	splash.CloseWaitForm();	}
 				splash.Dispose();
+				splash = null;
 			}
 		}
 
@@ -305,7 +307,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				bool GeneralConfigIsOk = true;
 				if (GeneralConfigInfo == null)
 				{	GeneralConfigIsOk = false;	}
-				if (GeneralConfigInfo.Id <= 0)
+				else if (GeneralConfigInfo.Id <= 0)
 				{	GeneralConfigIsOk = false;	}
 				if (!GeneralConfigIsOk)
 				{	throw new Exception("Falta guardar la configuración general");	}
@@ -372,6 +374,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		}
 		private void SubmitBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
 		{
+			bool InputValid = true;
 			try
 			{
 				this.Cursor = Cursors.WaitCursor;
@@ -381,7 +384,8 @@ namespace AuditaNET.Forms.SATWSProcess
 					bEnableEvents = false;
 					MessageToSplash("Enviando solicitud", "Validando datos ingresados");
 					//Validar Campos
-					if (IsFormValid() && IsRankValid())
+					InputValid = IsFormValid() && IsRankValid();
+					if (InputValid)
 					{
 						CLS_Solicitud_BAL SolicitudBAL = new CLS_Solicitud_BAL();
 
@@ -537,7 +541,8 @@ namespace AuditaNET.Forms.SATWSProcess
 			}
 			finally
 			{
-				ClearControls();
+				if (InputValid)
+				{	ClearControls();	}
 				LoadData();
 				this.Cursor = Cursors.Default;
 				bEnableEvents = true;
@@ -555,7 +560,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			{	LoadData();	}
 			catch (Exception Ex)
 			{
-				MessageBox.Show(String.Format("ActualizarbarButtonItem1_ItemClick: {0}", Ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk));
+				MessageBox.Show(String.Format("ActualizarbarButtonItem1_ItemClick: {0}", Ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 			}
 		}
 
