@@ -72,10 +72,10 @@ namespace AuditaNET.Forms.SATWSProcess
         {
             var Message = string.Empty;
 
-            if (string.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (string.IsNullOrEmpty(Convert.ToString(InicialDateEdit.EditValue)))
                 Message = "Falta capturar la fecha inicial";
 
-            if (string.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (string.IsNullOrEmpty(Convert.ToString(FinalDateEdit.EditValue)))
                 Message = "Falta capturar la fecha final";
 
             if (DateTime.Compare(InicialDateEdit.DateTime, FinalDateEdit.DateTime) > 0)
@@ -279,6 +279,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     splash.CloseWaitForm();
 
                 splash.Dispose();
+                splash = null;
             }
         }
 
@@ -875,6 +876,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     F.Tipo = 0;
                     F.Text += " [Emitidos]";
                     F.ShowDialog();
+                    F.Dispose();
                 }
             }
             catch (Exception ex)
@@ -898,6 +900,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     Cursor = Cursors.WaitCursor;
                     xANC420010 F = new xANC420010();
                     F.ShowDialog();
+                    F.Dispose();
                 }
             }
             catch (Exception ex)
@@ -923,6 +926,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     F.Tipo = 1;
                     F.Text += " [Recibidos]";
                     F.ShowDialog();
+                    F.Dispose();
                 }
             }
             catch (Exception ex)
