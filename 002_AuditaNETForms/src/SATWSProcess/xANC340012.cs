@@ -64,9 +64,9 @@ namespace AuditaNET.Forms.SATWSProcess
         {
             string Message = string.Empty;
 
-            if (string.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (string.IsNullOrEmpty(Convert.ToString(InicialDateEdit.EditValue)))
                 Message = "Falta capturar la fecha inicial";
-            if (string.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (string.IsNullOrEmpty(Convert.ToString(FinalDateEdit.EditValue)))
                 Message = "Falta capturar la fecha final";
 
             if (DateTime.Compare(InicialDateEdit.DateTime, FinalDateEdit.DateTime) > 0)
@@ -230,6 +230,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 proc.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
                 proc.StartInfo.WorkingDirectory = System.Environment.CurrentDirectory;
                 proc.Start();
+                proc.Dispose();
             }
         }
 
@@ -252,8 +253,9 @@ namespace AuditaNET.Forms.SATWSProcess
         }
 
         /// <summary>
-        /// This disposes the manager but keeps the field, and the method is called several times
-        /// per submit. The visibility check guards the close call.
+        /// This disposes the manager and clears the field, so the next wait-form call creates a
+        /// new one, and the method is called several times per submit. The visibility check
+        /// guards the close call.
         /// </summary>
         private void CloseSplash()
         {
@@ -263,6 +265,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     splash.CloseWaitForm();
 
                 splash.Dispose();
+                splash = null;
             }
         }
 
