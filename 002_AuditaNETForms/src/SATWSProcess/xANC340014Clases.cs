@@ -47,10 +47,10 @@ namespace AuditaNET.Forms.SATWSProcess
         {
             String msg = String.Empty;
 
-            if (String.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (String.IsNullOrEmpty(Convert.ToString(InicialDateEdit.EditValue)))
                 msg = "Falta capturar la fecha inicial";
 
-            if (String.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (String.IsNullOrEmpty(Convert.ToString(FinalDateEdit.EditValue)))
                 msg = "Falta capturar la fecha final";
 
             if (DateTime.Compare(InicialDateEdit.DateTime, FinalDateEdit.DateTime) > 0)
@@ -183,6 +183,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     monitorProcess.StartInfo.UseShellExecute = false;
                     monitorProcess.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
                     monitorProcess.Start();
+                    monitorProcess.Dispose();
                 }
             }
         }
@@ -225,7 +226,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 var isOk = true;
                 if (GeneralConfigInfo == null)
                     isOk = false;
-                if (!(GeneralConfigInfo.Id > 0))
+                else if (!(GeneralConfigInfo.Id > 0))
                     isOk = false;
 
                 if (!isOk)
@@ -380,7 +381,10 @@ namespace AuditaNET.Forms.SATWSProcess
                                     MessageToSplash("Enviando solicitud", "Esperando respuesta del SAT");
                                     var msg_send = AuditaNET.Classes.CLS_SATWSProcess.SendRequestWSSAT(ref _solicitudInfo, AuditaNET.Requester.TipoDescargaMasivaTerceros.Metadata);
                                     if (!String.IsNullOrEmpty(msg_send))
+                                    {
                                         incremental++;
+                                        throw new Exception(msg_send);
+                                    }
                                     else
                                     {
                                         String _mensaje = "Proceso Finalizado";
@@ -522,6 +526,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                             incremental++;
                                             if (incrementalPadre > 0)
                                                 incrementalPadre = incrementalPadre - segundos;
+                                            throw new Exception(msg_send);
                                         }
                                         else
                                         {
