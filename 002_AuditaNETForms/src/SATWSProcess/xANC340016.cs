@@ -112,9 +112,9 @@ namespace AuditaNET.Forms.SATWSProcess
         private bool IsFormValid()
         {
             string msg = string.Empty;
-            if (string.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (string.IsNullOrEmpty(Convert.ToString(InicialDateEdit.EditValue)))
                 msg = "Falta capturar la fecha inicial";
-            if (string.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            if (string.IsNullOrEmpty(Convert.ToString(FinalDateEdit.EditValue)))
                 msg = "Falta capturar la fecha final";
             if (DateTime.Compare(InicialDateEdit.DateTime, FinalDateEdit.DateTime) > 0)
                 msg = "La fecha inicial debe ser menor a la final";
@@ -236,6 +236,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     process.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;  // Hace la ventana invisible para el usuario.
                     process.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
                     process.Start();
+                    process.Dispose();
                 }
             }
         }
@@ -261,6 +262,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 if (splash.IsSplashFormVisible)
                     splash.CloseWaitForm();
                 splash.Dispose();
+                splash = null;
             }
         }
 
@@ -424,6 +426,7 @@ namespace AuditaNET.Forms.SATWSProcess
         {
             int cntOk = 0;
             int cntErrores = 0;
+            List<string> errores = new List<string>();
             // Inicia proceso de solicitud.
             try
             {
@@ -487,6 +490,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 if (!string.IsNullOrEmpty(result))
                                 {
                                     cntErrores++;
+                                    errores.Add(string.Format("{0}: {1}", Row["UUID"], result));
                                     if (cntErrores > 300)
                                     {
                                         throw new Exception(result);
@@ -507,13 +511,23 @@ namespace AuditaNET.Forms.SATWSProcess
 
                                         MessageToSplash(string.Format("Enviando {0}/ {1}", dt.Rows.Count, idx), string.Format("Error {0}", cntErrores));
 
-                                        SaveRequestOnServer(SATWSSolicitudInfo);
+                                        if (SaveRequestOnServer(SATWSSolicitudInfo) < 0)
+                                        {
+                                            cntErrores++;
+                                            errores.Add(string.Format("{0}: No se pudo guardar la solicitud en el servidor", Row["UUID"]));
+                                        }
 
                                         cntOk++;
                                     }
                                     else
                                         continue;
                                 }
+                            }
+
+                            if (errores.Count > 0)
+                            {
+                                CloseSplash();
+                                MessageBox.Show(string.Format("Solicitudes con error: {0}{1}{2}", cntErrores, Environment.NewLine, string.Join(Environment.NewLine, errores)), "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                             }
                         }
                         else
@@ -631,7 +645,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 foreach (string UUId in UUIDList)
                 {
                     DataRow row = tblInfo.NewRow();
-                    row["UUID"] = UUId;
+                    row["UUID"] = UUId.Trim();
                     tblInfo.Rows.Add(row);
                 }
 
