@@ -104,6 +104,8 @@ namespace AuditaNET.Forms.SATWSProcess
 
 
                         CloseSplash();
+                        if (!_resultadoFinal)
+                            MessageBox.Show(Detail, "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                         bEnableEvents = false;
                     }
                 }
