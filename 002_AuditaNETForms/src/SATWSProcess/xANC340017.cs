@@ -199,9 +199,8 @@ namespace AuditaNET.Forms.SATWSProcess
         private bool IsFormValid()
         {
             string message = String.Empty;
-            // When EditValue is null, ToString throws here. Convert.ToString is used for the final
-            // date instead.
-            if (String.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+            // Convert.ToString turns a null EditValue into an empty string for both dates.
+            if (String.IsNullOrEmpty(Convert.ToString(InicialDateEdit.EditValue)))
                 message = "Falta capturar la fecha inicial";
 
             if (String.IsNullOrEmpty(Convert.ToString(FinalDateEdit.EditValue)))
