@@ -131,9 +131,8 @@ namespace AuditaNET.Forms.SATWSProcess
                             IdSolicitud = solicitudInfoLocal.IdSolicitud;
                             Estatus = CLS_Solicitud_BAL.GetEstatusEquivalent(solicitudInfoLocal.EstatusAuditaNET);
                         }
-                        // In this branch a duplicate only logs and shows a message. Execution
-                        // continues to the send below, so the same parameters are still submitted
-                        // to SAT.
+                        // In this branch a duplicate logs, shows a message and ends the click, so
+                        // the same parameters are not submitted to SAT again.
                         if (!resultado)//ya existe la que se le está pidiendo en la bd
                         {
                             string msg = String.Format("Ya se ha solicitado previamente esta descarga [ IdSolicitud = {0} ], no se pueden enviar nuevamente los mismos parámetros. {1}", IdSolicitud, Environment.NewLine);
@@ -146,6 +145,7 @@ namespace AuditaNET.Forms.SATWSProcess
                             {
                                 MessageBox.Show(msg, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                             }
+                            return;
                         }
                         #region Envio y Respuesta de Solicitud Metadata
                         MessageToSplash("Enviando solicitud", "Esperando respuesta del SAT");
@@ -199,9 +199,9 @@ namespace AuditaNET.Forms.SATWSProcess
                         }
                         #endregion
                         CloseSplash();
-                        // Plain assignment replaces any earlier text, while the CFDI block appends
-                        // with +=. The final summary therefore holds metadata plus CFDI, or the
-                        // cancellation text alone if that block ran last.
+                        // Plain assignment replaces any earlier text, while the later blocks append
+                        // with +=. The final summary therefore holds metadata, CFDI and
+                        // cancellation text in that order.
                         messageMetadata = mensajeMetadataLog;
                         // ExecMonitor counts the blocks that reached the end of their send. It
                         // decides whether the summary is shown and whether the verify form is
@@ -310,8 +310,8 @@ namespace AuditaNET.Forms.SATWSProcess
 
                             }
                             // A duplicate CFDI request always ends the click here, so none of the
-                            // later blocks run. The metadata and cancellation branches, by
-                            // contrast, fall through and send again.
+                            // later blocks run. The metadata and cancellation branches do the
+                            // same.
                             return;
                         }
                         #region Envio y Respuesta de Solicitud CFDI
@@ -434,8 +434,8 @@ namespace AuditaNET.Forms.SATWSProcess
                             IdSolicitud = solicitudInfoLocal.IdSolicitud;
                             Estatus = CLS_Solicitud_BAL.GetEstatusEquivalent(solicitudInfoLocal.EstatusAuditaNET);
                         }
-                        // Same rule as the metadata branch: a duplicate is reported, but the
-                        // request is still sent afterwards.
+                        // Same rule as the metadata branch: a duplicate is reported and the
+                        // click ends without sending.
                         if (!resultado)//ya existe la que se le está pidiendo en la bd
                         {
                             string msg = String.Format("Ya se ha solicitado previamente esta descarga [ IdSolicitud = {0} ], no se pueden enviar nuevamente los mismos parámetros. {1}", IdSolicitud, Environment.NewLine);
@@ -448,12 +448,15 @@ namespace AuditaNET.Forms.SATWSProcess
                             {
                                 MessageBox.Show(msg, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                             }
+                            return;
                         }
                         #region Envio y Respuesta de Solicitud Metadata
                         MessageToSplash("Enviando solicitud", "Esperando respuesta del SAT");
-                        // The result of the cancellation send is not checked against empty the way
-                        // the other sends are. Acceptance is judged only by CodEstatus below.
+                        // The result of the cancellation send is checked against empty the way
+                        // the other sends are. Acceptance is then judged by CodEstatus below.
                         string result = ExecEnviarSolicitudCancel(ref cLS_Solicitud_Info);
+                        if (!string.IsNullOrEmpty(result))
+                            throw new Exception(result);
                       
                         string mensajeMetadataLog = string.Empty;
                         mensajeMetadataLog += string.Format("IdSolicitud: {0} {1}", cLS_Solicitud_Info.IdSolicitud, Environment.NewLine);
@@ -490,7 +493,7 @@ namespace AuditaNET.Forms.SATWSProcess
                         #endregion
 
                         CloseSplash();
-                        messageMetadata = mensajeMetadataLog;
+                        messageMetadata += mensajeMetadataLog;
                         ExecMonitor++;
                     }
 
@@ -547,8 +550,9 @@ namespace AuditaNET.Forms.SATWSProcess
                                 while (i <= 23)
                                 {
                                     MessageToSplash("Enviando solicitud", "Validando datos ingresados");
-                                    // horaInicio stays 0 on every pass. Each iteration receives
-                                    // the same start hour and only the block size.
+                                    // horaInicio follows i, so each iteration receives its own
+                                    // start hour and the block size.
+                                    horaInicio = i;
                                     SolicitudCFDIANFA3_4(dia, horasPorSolicitud, horaInicio, bitacora);
 
                                     i += horasPorSolicitud;
@@ -602,6 +606,7 @@ namespace AuditaNET.Forms.SATWSProcess
                                 while (i <= 1439)
                                 {
                                     MessageToSplash("Enviando solicitud", "Validando datos ingresados");
+                                    horaInicio = i;
                                     SolicitudCFDIANFA3_4(dia, horasPorSolicitud, horaInicio, bitacora);
 
                                     i += horasPorSolicitud;
