@@ -72,6 +72,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     xsft.Tipo = 0;
                     xsft.Text += " [Emitidos]";
                     xsft.ShowDialog();
+                    xsft.Dispose();
 
                 }
             }
@@ -93,6 +94,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
                     xANC420010 xancs = new xANC420010();
                     xancs.ShowDialog();
+                    xancs.Dispose();
                 }
             }
             catch (Exception ex)
@@ -117,6 +119,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     xsft.Tipo = 1;
                     xsft.Text += " [Recibidos]";
                     xsft.ShowDialog();
+                    xsft.Dispose();
                 }
 
             }
@@ -248,9 +251,8 @@ namespace AuditaNET.Forms.SATWSProcess
         private void UUIDTextEdit_EditValueChanging(object sender, DevExpress.XtraEditors.Controls.ChangingEventArgs e)
         {
             // EditValueChanging fires before the new value is applied, so Text still holds the
-            // previous value here; the first character typed into an empty field does not yet
-            // disable the group.
-            if (XMetadatosCheckEdit.Checked || GlobalesCheckEdit.Checked || UUIDTextEdit.Text != string.Empty)
+            // previous value here; the incoming value is read from e.NewValue instead.
+            if (XMetadatosCheckEdit.Checked || GlobalesCheckEdit.Checked || Convert.ToString(e.NewValue) != string.Empty)
             {
                 DisableObjects("ANFAUUID");
                 return;
