@@ -215,7 +215,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		private bool IsFormValid()
 		{
 			string empty = string.Empty;
-			if (string.IsNullOrEmpty(InicialDateEdit.EditValue.ToString()))
+			if (string.IsNullOrEmpty(Convert.ToString(InicialDateEdit.EditValue)))
 			{
 				empty = "Falta capturar la fecha inicial";
 			}
@@ -348,8 +348,8 @@ namespace AuditaNET.Forms.SATWSProcess
 			if (userPermissionsOverAuditaNet != null && userPermissionsOverAuditaNet[6])
 			{
 				System.Diagnostics.Process process = new System.Diagnostics.Process();
-				process.StartInfo.FileName = "cmd.exe";
-				string arguments = $"/C \"{Application.StartupPath}\\{"AuditaNET.exe"}\" {LORVAVEX.EVRERA.GLOBAL.gUsuario.Login} {LORVAVEX.EVRERA.GLOBAL.gUsuario.Password} {text} {1} {1}";
+				process.StartInfo.FileName = Path.Combine(Application.StartupPath, "AuditaNET.exe");
+				string arguments = $"\"{LORVAVEX.EVRERA.GLOBAL.gUsuario.Login}\" \"{LORVAVEX.EVRERA.GLOBAL.gUsuario.Password}\" {text} {1} {1}";
 				process.StartInfo.Arguments = arguments;
 				process.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
 				process.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
