@@ -177,7 +177,7 @@ namespace AuditaNET.Forms.SATWSProcess
             this.RazonSocialEmisorgridColumn.FieldName = "RazonSocialEmisor";
             this.RazonSocialEmisorgridColumn.Name = "RazonSocialEmisorgridColumn";
             this.RazonSocialEmisorgridColumn.Summary.AddRange(new DevExpress.XtraGrid.GridSummaryItem[] {
-            new DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Count, "Razón Social Emisor", "Registros {0}")});
+            new DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Count, "RazonSocialEmisor", "Registros {0}")});
             this.RazonSocialEmisorgridColumn.Visible = true;
             this.RazonSocialEmisorgridColumn.VisibleIndex = 2;
             this.RazonSocialEmisorgridColumn.Width = 255;
