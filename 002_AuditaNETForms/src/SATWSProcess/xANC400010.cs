@@ -196,11 +196,12 @@ namespace AuditaNET.Forms.SATWSProcess
                     }
                 }
 
-                // The same diaInfo object is reused for the received pass, so MasQuinientos set in
-                // the issued pass carries over into the received record saved below.
+                // The same diaInfo object is reused for the received pass, so MasQuinientos is
+                // cleared before the received ranges are checked for the record saved below.
                 if (ReceivedCheckEdit.Checked)
                 {
                     diaInfo.TipoComprobante = CLS_SatCfdiDiarioInfo.Tipo.Recibido;
+                    diaInfo.MasQuinientos = false;
                     // Received rows exclude those where the company is also the issuer, so
                     // invoices the company issues to itself are counted only under Emitido.
                     var rows = CLS_SATProcess.dtMetadata.Select(string.Format("FechaEmision>='{0}' AND FechaEmision<='{1}' AND RFCReceptor='{2}' AND RFCEmisor<>'{2}'", diaInfo.Fecha, diaInfo.Fecha.AddDays(1).AddSeconds(-1), CLS_SATProcess.CompanyInfo.Rfc));
@@ -387,6 +388,8 @@ namespace AuditaNET.Forms.SATWSProcess
                                     }
                                 }
                             }
+
+                            SATLogin.Dispose();
 
                             if (!confirm && attempLogin == 3)
                             {
