@@ -142,7 +142,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 // {0} and {1} are the header tables of the two books, {2} and {3} are the day
                 // bounds, and {4} is the quoted origin list. Only non-cancelled 'pago' rows with
                 // no payment and no linked document are returned.
-                string query = "select UPPER(UUIDSAT) from gMaestraSAT gm " +
+                string query = "select UPPER(UUIDSAT) as UUIDSAT from gMaestraSAT gm " +
                                 "left outer join {0} pago on pago.OperacionIdSAT = gm.NUM_DOC " +
                                 "left outer join {1} doc on doc.OperacionIdSAT = pago.NUM_DOC " +
                                 "where gm.OrigenSAT in({4}) and gm.TipoComprobanteSAT = 'pago' " +
@@ -201,12 +201,13 @@ namespace AuditaNET.Forms.SATWSProcess
                     // before the download form opens. That state also allows the Close below to
                     // pass FormClosing.
                     cleanTempTables();
-                    new Forms.SATProcess.xANC590010()
+                    using (var downloadForm = new Forms.SATProcess.xANC590010()
                     {
                         IsAuto = true,
                         UUIDEmitidos = temporalUUID,
                         UUIDRecibidos = temporalUUIDREC
-                    }.ShowDialog();
+                    })
+                        downloadForm.ShowDialog();
                 }
                 startbarButtonItem.Enabled = true;
                 Close();
@@ -392,6 +393,8 @@ namespace AuditaNET.Forms.SATWSProcess
                 //Creacion del webBrowser.
                 CheckForIllegalCrossThreadCalls = false;
                 this.SatBrowserHide = new WebBrowser();
+                WebBrowser createdBrowser = this.SatBrowserHide;
+                this.FormClosed += (s, a) => createdBrowser.Dispose();
                 this.SatBrowserHide.ScriptErrorsSuppressed = true;
                 this.SatBrowserHide.DocumentCompleted += SATWebBrowser_DocumentCompleted2;
 
