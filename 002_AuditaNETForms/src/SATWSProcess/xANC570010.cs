@@ -77,11 +77,11 @@ namespace AuditaNET.Forms.SATWSProcess
                 // Declarando DataTable Padre
                 DataTable dt = new DataTable();
                 dt.Columns.Add("Fecha", typeof(DateTime));
-                // Counts are stored as Int16. GenerateRanges reads them back with Convert.ToInt16.
-                dt.Columns.Add("SATE", typeof(System.Int16));
-                dt.Columns.Add("BDE", typeof(System.Int16));
-                dt.Columns.Add("SATR", typeof(System.Int16));
-                dt.Columns.Add("BDR", typeof(System.Int16));
+                // Counts are stored as Int32. GenerateRanges reads them back with Convert.ToInt32.
+                dt.Columns.Add("SATE", typeof(System.Int32));
+                dt.Columns.Add("BDE", typeof(System.Int32));
+                dt.Columns.Add("SATR", typeof(System.Int32));
+                dt.Columns.Add("BDR", typeof(System.Int32));
                 dt.Columns.Add("Estado", typeof(string));
 
                 // Llenando Tabla en Memoria
@@ -232,6 +232,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     updateTableEstado(id, string.Format("Analisis Metadatos {0}", tipo == 0 ? "Emitidos" : "Recibidos"));
                     bandedGridView1.SelectRow(id);
 
+                    CloseSplash();
                     performMetadataDownload(dBuscar, MetaDataTipo);
                     i++;
                 }
@@ -304,7 +305,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
                 // Recuperando Arreglo
                 DataRow[] array = ((DataView)bandedGridView1.DataSource).ToTable().Select(string.Format("{0} is null or {1} <> {0}", column2, column), "Fecha");
-                int iMaxSolicitud = (short)ComprobantesspinEdit.Value;
+                int iMaxSolicitud = (int)ComprobantesspinEdit.Value;
 
                 // Generando nuevos Rangos
                 List<DateTime[]> dateRanges = new List<DateTime[]>();
@@ -318,14 +319,14 @@ namespace AuditaNET.Forms.SATWSProcess
                         dI = (dI == DateTime.MinValue) ? dEvaluar : dI;
                         dTemp1 = (dTemp1 == DateTime.MinValue) ? dEvaluar : dTemp1;
 
-                        i += (!string.IsNullOrEmpty(row[column].ToString())) ? Convert.ToInt16(row[column]) : 0;
+                        i += (!string.IsNullOrEmpty(row[column].ToString())) ? Convert.ToInt32(row[column]) : 0;
 
                         if (dEvaluar.Subtract(dTemp1).Days > 1)
                         {
                             dF = dTemp1;
                             dateRanges.Add(new DateTime[] { dI, dF });
                             dI = dEvaluar;
-                            i = 0;
+                            i = (!string.IsNullOrEmpty(row[column].ToString())) ? Convert.ToInt32(row[column]) : 0;
                         }
                         else if (i >= iMaxSolicitud)
                         {
@@ -389,6 +390,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 // grid data, not the live table.
                 Hide();
                 _frmView.ShowDialog();
+                Show();
             }
             catch (Exception ex)
             {
@@ -416,6 +418,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 EnvioSolicitud.ParameterList = sendToForm;
                 EnvioSolicitud.ShowDialog();
             }
+            EnvioSolicitud.Dispose();
         }
         private void performMetadataDownload(DateTime _dateDownload, int TipoComprante)
         {
@@ -445,6 +448,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 FormGEN.IsAuto = true;
                 CLS_SATProcess.IsAutoImport = true;
                 FormGEN.ShowDialog();
+                FormGEN.Dispose();
             }
             catch (Exception ex)
             {
@@ -463,6 +467,7 @@ namespace AuditaNET.Forms.SATWSProcess
             proc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
             proc.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
             proc.Start();
+            proc.Dispose();
         }
 
         #endregion
