@@ -128,22 +128,24 @@ namespace AuditaNET.Forms.SATWSProcess
         {
             try
             {
-                var proc = new Process();
-                proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "AuditaNET.exe");
-                proc.StartInfo.Arguments = args;
-                // The child process takes the current directory as its working directory, which is
-                // not always the executable's folder.
-                proc.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
-                proc.Start();
-                if (blockForm)
+                using (var proc = new Process())
                 {
-                    // With blockForm set, the UI thread waits until the child process exits.
-                    proc.WaitForExit();
+                    proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "AuditaNET.exe");
+                    proc.StartInfo.Arguments = args;
+                    // The child process takes the current directory as its working directory, which is
+                    // not always the executable's folder.
+                    proc.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
+                    proc.Start();
+                    if (blockForm)
+                    {
+                        // With blockForm set, the UI thread waits until the child process exits.
+                        proc.WaitForExit();
+                    }
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                // Do nothing
+                throw new Exception(string.Format("ExecProcess: {0}", ex.Message));
             }
         }
 
@@ -208,27 +210,29 @@ namespace AuditaNET.Forms.SATWSProcess
         {
             try
             {
-                xANC610010 f = new xANC610010();
-                // The analysis form is always opened as a modal dialog; wait only controls whether
-                // it shows its messages.
-                f.IsAuto = true;
-                f.Fecha = dia;
-                f.Tipo = tipo;
-                f.IsMetadato = true;
-                if (wait)
+                using (xANC610010 f = new xANC610010())
                 {
-                    f.showMessages = false;
-                    f.ShowDialog();
-                }
-                else
-                {
-                    f.showMessages = true;
-                    f.ShowDialog();
+                    // The analysis form is always opened as a modal dialog; wait only controls whether
+                    // it shows its messages.
+                    f.IsAuto = true;
+                    f.Fecha = dia;
+                    f.Tipo = tipo;
+                    f.IsMetadato = true;
+                    if (wait)
+                    {
+                        f.showMessages = false;
+                        f.ShowDialog();
+                    }
+                    else
+                    {
+                        f.showMessages = true;
+                        f.ShowDialog();
+                    }
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                // Do nothing
+                throw new Exception(string.Format("ExecMetadataWS: {0}", ex.Message));
             }
         }
 
@@ -270,7 +274,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 {
                     int Tipo = fila.ItemArray[5].ToString().Contains("[E]") ? 0 : (fila.ItemArray[5].ToString().Contains("[R]") ? 1 : 2);
                     // This call passes 0 as the last argument, while the single-row button passes
-                    // 1 and also has no "both" case.
+                    // 1.
                     parameters = BuildArguments(
                         gUsuario.Login,
                         gUsuario.Password,
@@ -417,12 +421,8 @@ namespace AuditaNET.Forms.SATWSProcess
             }
             catch (Exception)
             {
-                // Do nothing
-            }
-            finally
-            {
-                // This runs as soon as the thread is handed off, not when the query ends; the real
-                // end state is set by the FINISHED callback.
+                // This runs only when the query could not be started; otherwise the end state is
+                // set by the FINISHED callback.
                 bEnableEvents = true;
                 Cursor = Cursors.Default;
                 this.CloseSplash();
@@ -502,15 +502,15 @@ namespace AuditaNET.Forms.SATWSProcess
                     }
                     else if (btn.Text.Contains("UUID"))
                     {
-                        int Tipo = btn.Text.Contains("[E]") ? 0 : 1;
+                        int Tipo = btn.Text.Contains("[E]") ? 0 : (btn.Text.Contains("[R]") ? 1 : 2);
                         parameters = BuildArguments(
                             gUsuario.Login,
                             gUsuario.Password,
                             "ANEH",
                             fecha.ToString("yyyy-MM-dd"),
                             fecha.ToString("yyyy-MM-dd"),
-                            (Tipo == 0) ? 1 : 0,
-                            (Tipo == 1) ? 1 : 0,
+                            (Tipo == 0 || Tipo == 2) ? 1 : 0,
+                            (Tipo == 1 || Tipo == 2) ? 1 : 0,
                             1);
                         ExecProcess(parameters, false);
                     }
