@@ -115,9 +115,10 @@ namespace AuditaNET.Forms.SATWSProcess
                 {
                     splashScreen.CloseWaitForm();
                 }
-                // The manager is disposed but the field keeps its reference. MessageToSplash
-                // reuses that reference as long as it is not null.
+                // The manager is disposed and the field is cleared, so MessageToSplash
+                // creates a new one the next time it is needed.
                 splashScreen.Dispose();
+                splashScreen = null;
             }
         }
 
@@ -281,7 +282,7 @@ order by fecha"
                             EndDate = previousDay;
                             lFechas.Add(new DateTime[] { InitialDate, EndDate });
                             InitialDate = dateAux;
-                            cantidadMes = 0;
+                            cantidadMes = string.IsNullOrEmpty(row[columnName_SAT].ToString()) ? 0 : Convert.ToInt16(row[columnName_SAT]);
                         }
                         else if (cantidadMes >= daysByWS)
                         {
