@@ -34,6 +34,7 @@ namespace AuditaNET.Forms.SATWSProcess
         private Hashtable ht = new Hashtable();
         private CLS_CompaniaBAL CompanysBAL = new CLS_CompaniaBAL();
         private DataTable dtLookUp = new DataTable();
+        private Boolean ActivatedErrorShown = false;
         #endregion
 
         #region Constructor
@@ -127,15 +128,16 @@ namespace AuditaNET.Forms.SATWSProcess
                 CLS_Project BLP = new CLS_Project();
                 if (P != null)
                 {
-                    CONFIG = BLP.GetConnectionStringsObject(P);
+                    var NewConfig = BLP.GetConnectionStringsObject(P);
+                    // The connection is checked before CONFIG is replaced, so a false result
+                    // leaves CONFIG pointing at the previous project.
+                    Boolean VerifyConnection = LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(NewConfig.SystemConnectionString);
+                    if (VerifyConnection == false) { MessageBox.Show(string.Format("No fue posible contectarse al proyecto especificado: {0}", ProjectId)); return false; }
+                    CONFIG = NewConfig;
                     CONFIG.CONN_STRING_SIST = CONFIG.EstuderConnectionString;
                     CONFIG.CONN_STRING_PASS = CONFIG.PassConnectionString;
                     CONFIG.CONN_STRING_BOOK = CONFIG.SystemConnectionString;
                     CONFIG.CLAVE_SISTEMA = Properties.Resources.ProgramName;
-                    // The connection strings are already assigned before this check, so a false
-                    // result still leaves CONFIG pointing at the unreachable project.
-                    Boolean VerifyConnection = LORVAVEX.EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(CONFIG.SystemConnectionString);
-                    if (VerifyConnection == false) { MessageBox.Show(string.Format("No fue posible contectarse al proyecto especificado: {0}", ProjectId)); return false; }
                     return true;
                 }
                 else { MessageBox.Show(string.Format("No fue posible encontrar al proyecto especificado: {0}", ProjectId)); return false; }
@@ -159,15 +161,14 @@ namespace AuditaNET.Forms.SATWSProcess
                 Proxy.LicenseServiceActive();
                 CLS_ProjectInfo Project = new CLS_ProjectInfo();
                 C = CompanysBAL.GetCompaniaInfo();
-                // Keys are project ids and values are configuration names; a second monitored
-                // project with the same id as the current one makes Hashtable.Add throw, which
-                // ends the load early and leaves LoadForm true.
+                // Keys are project ids and values are configuration names; monitored projects
+                // whose id is already listed are skipped below.
                 ht.Add(Convert.ToInt32(CONFIG.ProjectCode), CONFIG.ProjectName);
                 EmpresaListcomboBoxEdit.Properties.Items.Add(CONFIG.ProjectName);
                 DataRow newRow = dtLookUp.NewRow();
                 newRow["IdProject"] = CONFIG.ProjectCode;
-                newRow["RFC"] = C.Rfc;
-                newRow["RazonSocial"] = C.RazonSocial;
+                newRow["RFC"] = C != null ? C.Rfc : string.Empty;
+                newRow["RazonSocial"] = C != null ? C.RazonSocial : string.Empty;
                 dtLookUp.Rows.Add(newRow);
                 AgenciaslookUpEdit.Properties.DataSource = dtLookUp;
                 AgenciaslookUpEdit.Properties.DisplayMember = "RFC";
@@ -177,11 +178,11 @@ namespace AuditaNET.Forms.SATWSProcess
                     CLS_CompaniaInfo C2 = CompanysBAL.GetCompaniaInfo();
                     foreach (MonitorSATProyecto S in SATWSMonitor.Proyectos)
                     {
+                        if (ht.ContainsKey(S.IdProyecto)) { continue; }
                         // VerifySelectProject switches CONFIG to the monitored project so that the
-                        // following GetCompaniaInfo reads that project's company; its return value
-                        // is ignored, so a failed check still adds a row when the project is
-                        // found.
-                        VerifySelectProject(S.IdProyecto);
+                        // following GetCompaniaInfo reads that project's company; a project that
+                        // fails the check is skipped.
+                        if (VerifySelectProject(S.IdProyecto) == false) { continue; }
                         Project = Proxy.GetProject(S.IdProyecto);
                         // A fresh business object is built after each switch so the company is
                         // read against the connection strings just set in CONFIG.
@@ -191,8 +192,8 @@ namespace AuditaNET.Forms.SATWSProcess
                         {
                             newRow = dtLookUp.NewRow();
                             newRow["IdProject"] = Project.Id;
-                            newRow["RFC"] = C2.Rfc;
-                            newRow["RazonSocial"] = C2.RazonSocial;
+                            newRow["RFC"] = C2 != null ? C2.Rfc : string.Empty;
+                            newRow["RazonSocial"] = C2 != null ? C2.RazonSocial : string.Empty;
                             dtLookUp.Rows.Add(newRow);
                             EmpresaListcomboBoxEdit.Properties.Items.Add(Project.ConfigurationName);
                             ht.Add(Project.Id, Project.ConfigurationName);
@@ -271,10 +272,15 @@ namespace AuditaNET.Forms.SATWSProcess
             try
             {
                 LoadData();
+                ActivatedErrorShown = false;
             }
             catch (Exception ex)
             {
-                MessageBox.Show(string.Format("xANC380010_Activated: {0}", ex.Message));
+                if (ActivatedErrorShown == false)
+                {
+                    ActivatedErrorShown = true;
+                    MessageBox.Show(string.Format("xANC380010_Activated: {0}", ex.Message));
+                }
             }
         }
         private void ExcelbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
