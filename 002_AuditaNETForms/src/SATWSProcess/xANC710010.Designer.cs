@@ -371,7 +371,7 @@ namespace AuditaNET.Forms.SATWSProcess
             // IdGridColumn
             // 
             this.IdGridColumn.Caption = "Id";
-            this.IdGridColumn.ColumnEdit = this.EstatusRepositoryItemImageComboBox;
+            this.IdGridColumn.ColumnEdit = null;
             this.IdGridColumn.FieldName = "NUM_DOC";
             this.IdGridColumn.Name = "IdGridColumn";
             // 
