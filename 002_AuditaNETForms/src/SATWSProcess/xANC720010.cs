@@ -4,6 +4,7 @@ using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Threading;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using DevExpress.XtraBars;
 using DevExpress.XtraEditors.Controls;
@@ -379,7 +380,7 @@ namespace AuditaNET.Forms.SATWSProcess
         /// Downloads one month through the external PHP process and imports the produced files into
         /// gPHPMetadatosSAT. It makes one attempt plus up to three retries.
         /// </summary>
-        private void DPHPMetadatosbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
+        private async void DPHPMetadatosbarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
         {
             try
             {
@@ -490,9 +491,9 @@ namespace AuditaNET.Forms.SATWSProcess
                         splashScreen.SetWaitFormCaption("Reintentando Descarga");
                         splashScreen.SetWaitFormDescription($"Intento {reintento} de 3");
 
-                        // Each retry waits 60 seconds on the UI thread, which blocks it. The worst
+                        // Each retry waits 60 seconds without blocking the UI thread. The worst
                         // case is 3 minutes of waiting plus the time of four downloads.
-                        Thread.Sleep(60000);
+                        await Task.Delay(60000);
                         bool DownloadSucces = DownloadByPHPProcess(DescargaInfo);
 
                         if (DownloadSucces) break;
