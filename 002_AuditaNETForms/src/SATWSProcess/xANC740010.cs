@@ -164,7 +164,9 @@ namespace AuditaNET.Forms.SATWSProcess
         }
         private void StartService()
         {
-            // This relies on _Monitor having been set by an earlier ProcessService run.
+            // _Monitor is set by an earlier ProcessService run; otherwise it is loaded from the saved file.
+            if (_Monitor == null)
+                _Monitor = MonitorSAT.LoadFromFile(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Resources.ConfigMonitorSatFileName));
             CLS_GeneralFunctions_BAL.servicePath = _Monitor.Configuracion.RutaInstalacion;
             CLS_GeneralFunctions_BAL.StartService();
         }
@@ -285,6 +287,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 if (Tag == caption_proc[0])
                 {
                     Proceso.Kill();
+                    Proceso.WaitForExit();
                 }
             }
         }
