@@ -181,6 +181,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		}
 		private void spinEditAnioInicio_EditValueChanged(object sender, EventArgs e)
 		{
+			bool bHabilitado = bEnableEvents;
 			try
 			{
 				if (bEnableEvents)
@@ -198,7 +199,8 @@ namespace AuditaNET.Forms.SATWSProcess
 			}
 			finally
 			{
-				bEnableEvents = true;
+				if (bHabilitado)
+					bEnableEvents = true;
 			}
 		}
 		private void spinEditAnioFinal_EditValueChanged(object sender, EventArgs e)
@@ -247,6 +249,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		}
 		private void spinEditMes_EditValueChanged(object sender, EventArgs e)
 		{
+			bool bHabilitado = bEnableEvents;
 			try
 			{
 				if (bEnableEvents)
@@ -264,7 +267,8 @@ namespace AuditaNET.Forms.SATWSProcess
 			}
 			finally
 			{
-				bEnableEvents = true;
+				if (bHabilitado)
+					bEnableEvents = true;
 			}
 		}
 		private void barButtonItem1_ItemClick(object sender, DevExpress.XtraBars.ItemClickEventArgs e)
