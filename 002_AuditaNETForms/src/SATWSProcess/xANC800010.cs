@@ -152,6 +152,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     if (splash.IsSplashFormVisible)
                         splash.CloseWaitForm();
                     splash.Dispose();
+                    splash = null;
                 }
             }
             #endregion
@@ -173,6 +174,8 @@ namespace AuditaNET.Forms.SATWSProcess
                     DateTime StartDate =  Convert.ToDateTime("2020-01-05");
                     int _SumDays = 0;
 
+                    try
+                    {
                     foreach(var item in _TestDT.Rows)
                     {
                         CLS_Solicitud_BAL BALTmp = new CLS_Solicitud_BAL();
@@ -216,8 +219,8 @@ namespace AuditaNET.Forms.SATWSProcess
                             var _Caption = string.Format("Ya se ha solicitado previamente esta descarga [ IdSolicitud = {0} ], no se pueden enviar nuevamente los mismos parámetros. {1}", _IdSolicitudSAT, Environment.NewLine);
                             // A duplicate with status Aceptada or empty, or Descargada or
                             // Importada, only produces a message, and only outside auto mode.
-                            // Other statuses show nothing. In every case execution still reaches
-                            // the send below.
+                            // Other statuses show nothing. In every case the send below is
+                            // skipped and the next day is taken.
                             if (_Estatus == "Aceptada" || _Estatus == "")
                             {
                                 if (!IsAuto)
@@ -233,11 +236,14 @@ namespace AuditaNET.Forms.SATWSProcess
                                     }
                                 }
                             }
+                            CloseSplash();
+                            _SumDays++;
+                            continue;
                         }
                         MessageToSplash("Enviando solicitud", "Esperando respuesta del SAT");
                         // SATWSSolicitudInfo is passed by ref and filled with IdSolicitud,
                         // CodEstatus and Mensaje. Any returned text is treated as an error and
-                        // ends the whole loop through an exception, which leaves the splash open.
+                        // ends the whole loop through an exception, which closes the splash.
                         var _MessageWS = CLS_SATWSProcess.SendRequestWSSAT(ref SATWSSolicitudInfo, Requester.TipoDescargaMasivaTerceros.Metadata);
                         if (!string.IsNullOrEmpty(_MessageWS))
                             throw new Exception(_MessageWS);
@@ -276,8 +282,8 @@ namespace AuditaNET.Forms.SATWSProcess
                             _GuardarInformacion = false;
                             _Msg += string.Format("Al no ser una solicitud aceptada, no se guardará el registro, ni continuará el proceso. Contacte soporte técnico para más información.{0}", Environment.NewLine);
                         }
-                        // CloseSplash disposes the manager but does not set the field to null. The
-                        // next MessageToSplash call then works with the disposed instance.
+                        // CloseSplash disposes the manager and clears the field, so the next
+                        // MessageToSplash call creates a new instance.
                         CloseSplash();
                         // Only the last request's text is kept, and it is shown once after the
                         // loop.
@@ -285,6 +291,12 @@ namespace AuditaNET.Forms.SATWSProcess
                         ExecMonitor++;
                         _SumDays++;
                         LoadData();
+                    }
+                    }
+                    catch (Exception ex)
+                    {
+                        CloseSplash();
+                        MessageBox.Show(ex.Message, "Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
                     }
                     
                 }
