@@ -56,6 +56,7 @@ namespace AuditaNET.Forms.SATWSProcess
         DataSet dsRes;
         int IdProjectExc;
         int FilaActual = 1;
+        bool ReintentoConsultar;
         int ContadorHojas;
         int anioini_MultiSheet;
         int aniofin_MultiSheet;
@@ -389,9 +390,11 @@ namespace AuditaNET.Forms.SATWSProcess
             }
             catch (Exception mi_excepcion)
             {
-                if (IsAuto)
+                if (IsAuto && !ReintentoConsultar)
                 {
+                    ReintentoConsultar = true;
                     Consultar();
+                    ReintentoConsultar = false;
                 }
                 else
                 {
@@ -552,36 +555,36 @@ namespace AuditaNET.Forms.SATWSProcess
                     int j;
                     for (j = 0; j < 11; j++)
                     {
+                        // Once month 12 has been read, the counter resets to 0 and the year
+                        // advances, so this pass compares month 1 of the following year.
+                        if (DiasTotMes == 12)
+                        {
+                            DiasTotMes = 0;
+                            YearSAT = YearSAT + 1;
+                        }
                         b = (from r in table.AsEnumerable()
                              where r.Field<DateTime>("Fecha").Month == DiasTotMes + 1
                              where r.Field<DateTime>("Fecha").Year == YearSAT - 1
                              select r.Field<int>("SAT")).Sum();
                         DiasTotMes = DiasTotMes + 1;
                         DatosSATtotal = DatosSATtotal + b;
-                        // After month 12 the counter resets to 0 and the year advances, so the
-                        // next pass compares month 1 of the following year.
-                        if (DiasTotMes == 13)
-                        {
-                            DiasTotMes = 0;
-                            YearSAT = YearSAT + 1;
-                        }
                     }
                     // This is integer division by 12, not by the 11 months summed, so the result
                     // is truncated before Math.Ceiling. For example, a SAT sum of 130 gives 10.
                     DatosSATtotal = DatosSATtotal / 12;
                     for (j = 0; j < 11; j++)
                     {
+                        if (DiasTotMesBD == 12)
+                        {
+                            DiasTotMesBD = 0;
+                            YearBD = YearBD + 1;
+                        }
                         b = (from r in table.AsEnumerable()
                              where r.Field<DateTime>("Fecha").Month == DiasTotMesBD + 1
                              where r.Field<DateTime>("Fecha").Year == YearBD - 1
                              select r.Field<int>("BD")).Sum();
                         DiasTotMesBD = DiasTotMesBD + 1;
                         DatosBDtotal = DatosBDtotal + b;
-                        if (DiasTotMesBD == 13)
-                        {
-                            DiasTotMesBD = 0;
-                            YearBD = YearBD + 1;
-                        }
 
                     }
                     DatosBDtotal = DatosBDtotal / 12;
@@ -809,12 +812,20 @@ namespace AuditaNET.Forms.SATWSProcess
                     smtp.UseDefaultCredentials = false;
                     smtp.Credentials = new NetworkCredential(emisor, contraseña);
                     smtp.EnableSsl = true;
-                    smtp.Send(mail);
-                    // The attachment is disposed before the delete, because it holds the file
-                    // open.
-                    attachment.Dispose();
-                    mail.Attachments.Clear();
-                    File.Delete(ExcelFileName);
+                    try
+                    {
+                        smtp.Send(mail);
+                    }
+                    finally
+                    {
+                        // The attachment is disposed before the delete, because it holds the file
+                        // open.
+                        attachment.Dispose();
+                        mail.Attachments.Clear();
+                        mail.Dispose();
+                        smtp.Dispose();
+                        File.Delete(ExcelFileName);
+                    }
                     #endregion
                 }
                 this.Close();
