@@ -60,7 +60,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
 
             // Each failing check overwrites the previous message, so only the last failure is
             // shown. The form is valid only when none fails.
-            if (String.IsNullOrEmpty(InicialDateEdit.EditValue.ToString())) ErrorDescription = "Falta capturar la fecha inicial";
+            if (String.IsNullOrEmpty(InicialDateEdit.EditValue?.ToString())) ErrorDescription = "Falta capturar la fecha inicial";
             if (String.IsNullOrEmpty(FinalDateEdit.EditValue?.ToString())) ErrorDescription = "Falta capturar la fecha final";
             if (DateTime.Compare(InicialDateEdit.DateTime, FinalDateEdit.DateTime) > 0) ErrorDescription = "La fecha inicial debe ser menor a la final";
 
@@ -200,6 +200,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                 p.StartInfo.Arguments = parametros;
                 p.StartInfo.WorkingDirectory = Environment.CurrentDirectory;
                 p.Start();
+                p.Dispose();
                 
             }
 
