@@ -113,6 +113,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                         bool showCancelados = showCanceledcheckEdit.Checked;
                         // ExportToExcel runs on a separate thread through CallBack, so the handler
                         // returns at once and the form stays responsive.
+                        bEnableEvents = false;
                         CallBack.RunMethod(new Thread(() => ExportToExcel(FinalFileName, anioCon, mesCon, byFechaPago, showCancelados)));
                     }
                 }
@@ -300,7 +301,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                         break;
                     case "SHOWLOADING":
                         this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
-                        bEnableEvents = true;
+                        bEnableEvents = false;
                         Splash.SetProgressValue(0);
                         Splash.Show("Espere un momento", "Procesando...");
                         break;
@@ -372,6 +373,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
         /// </summary>
         public void ExportToExcel(string FinalFileName, int anio, int mes, bool byFechaPago, bool showCancelados)
         {
+            string ArchivoExportado = null;
             try
             {
                 int contadorHojas = 0;
@@ -414,7 +416,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                     // The unticked rows of the column grid name the columns to drop. The names
                     // must match the column names of the joined table, P_ and F_ prefixes
                     // included, because the grid was filled from that table.
-                    string[] ColumnasRemover = getColumnsRemove();
+                    string[] ColumnasRemover = (string[])this.Invoke(new Func<string[]>(getColumnsRemove));
                     dtRecibosNomina = RemoveColumnByName(ColumnasRemover, Datos);
                     int limite = 100000;
                     // Pads the month to two digits for the sheet name, so month 3 gives "03" and
@@ -472,6 +474,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESS2", StrValue = "Guardando información en disco" });
                     workbook.SaveAs(FinalFileName);
+                    ArchivoExportado = FinalFileName;
                 }
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
@@ -486,7 +489,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
-                ShowFileExport(FinalFileName);
+                ShowFileExport(ArchivoExportado);
             }
         }
 
