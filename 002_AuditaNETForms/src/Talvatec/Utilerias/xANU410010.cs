@@ -201,6 +201,7 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
                     IsNew = false;
                     ProjectSearchLookUpEdit.EditValue = row["ProjectId"];
                     ProcessComboBoxEdit.Text = Convert.ToString(row["Process"]);
+                    IsVerifyCheckEdit.Checked = row["IsVerify"] is bool && (bool)row["IsVerify"];
                     NewFilterLayoutControlItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always;
                 }
             }
@@ -406,17 +407,20 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
         {
             string type = "System.Windows.Forms.PropertyGridInternal.GridErrorDlg";
             Type type2 = typeof(Form).Assembly.GetType(type);
-            Form form = (Form)Activator.CreateInstance(type2, new object[]
+            using (PropertyGrid propertyGrid = new PropertyGrid())
+            using (Form form = (Form)Activator.CreateInstance(type2, new object[]
             {
-                new PropertyGrid()
-            });
-            form.Text = Title;
-            type2.GetProperty("Details").SetValue(form, DetailedMessage, null);
-            type2.GetProperty("Message").SetValue(form, Message, null);
-            // Only the OK button is left visible, so the result is the OK result.
-            Control[] array = form.Controls.Find("cancelBtn", true);
-            array[0].Visible = false;
-            return form.ShowDialog();
+                propertyGrid
+            }))
+            {
+                form.Text = Title;
+                type2.GetProperty("Details").SetValue(form, DetailedMessage, null);
+                type2.GetProperty("Message").SetValue(form, Message, null);
+                // Only the OK button is left visible, so the result is the OK result.
+                Control[] array = form.Controls.Find("cancelBtn", true);
+                array[0].Visible = false;
+                return form.ShowDialog();
+            }
         }
 
         private void DeleteBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
