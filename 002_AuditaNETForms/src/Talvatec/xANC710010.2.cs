@@ -419,7 +419,7 @@ namespace AuditaNET.Forms.Talvatec
                     {
                         FinalFileName = null;
                     }
-                    if (contadorHojas == 0 && (fecha.Day == ultimoDiaDelMes.Day || fecha == fecha_final))
+                    if (contadorHojas == 0)
                     {
                         nuevoArchivo = true;
                     }
