@@ -122,6 +122,7 @@ namespace AuditaNET.Forms.Talvatec
                             workbook.Worksheets.Add(auxDt);
                             CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESS2", StrValue = "Guardando información en disco" });
                             workbook.SaveAs(FinalFileName);
+                            workbook.Dispose();
                             newFile = true;
                             auxDt = null;
                             contador = 0;
