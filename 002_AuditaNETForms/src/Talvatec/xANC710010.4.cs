@@ -301,9 +301,8 @@ namespace AuditaNET.Forms.Talvatec
                                 connection_aux = CONFIG.CONN_STRING_BOOK;
                             }
                             CLS_gMaestraSAT_BAL oServiceProvider = new CLS_gMaestraSAT_BAL {  };
-                            // The entity is looked up by the ID of the focused grid row, while the
-                            // period comes from the first checked row.
-                            gMaestraInfo = oServiceProvider.GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(col)));
+                            // Both the entity ID and the period come from the first checked row.
+                            gMaestraInfo = oServiceProvider.GetEntityObjects(Convert.ToInt32(drv["ID"]));
                             // A UUID longer than 36 characters does not fit the standard GUID
                             // form. For these the XML body is fetched separately through
                             // GetGenericXML.
@@ -474,6 +473,8 @@ namespace AuditaNET.Forms.Talvatec
                             string pathReport = oReport.GetRPTFilePath(Path.Combine(Application.StartupPath, "RPT"), oReportInfo.Id);
                             ReportDocument rptCurrentPayment = CLS_Report.LoadRPT(pathReportPayment, null);
                             ReportDocument rptCurrent = CLS_Report.LoadRPT(pathReport, null);
+                            try
+                            {
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
                                 Splash.SetDescription(string.Format("{0} de {1}",i+1,TempGridCheckMarkSelection.SelectedCount));
@@ -492,6 +493,8 @@ namespace AuditaNET.Forms.Talvatec
                                 // connection, so each PDF reads from the database of its own
                                 // month. The copies loaded before the loop only supply the .rpt
                                 // file paths, and the first pass replaces them.
+                                if (rptCurrentPayment != null) { rptCurrentPayment.Close(); rptCurrentPayment.Dispose(); rptCurrentPayment = null; }
+                                if (rptCurrent != null) { rptCurrent.Close(); rptCurrent.Dispose(); rptCurrent = null; }
                                 rptCurrentPayment = CLS_Report.LoadRPT(pathReportPayment, null, connection_aux);
                                 rptCurrent = CLS_Report.LoadRPT(pathReport, null, connection_aux);
                                 CLS_gMaestraSAT_BAL oServiceProviderg = new CLS_gMaestraSAT_BAL {   };
@@ -551,6 +554,12 @@ namespace AuditaNET.Forms.Talvatec
                                 rptCurrent.Close();
                                 rptCurrent.Dispose();
                                 rptCurrent = null;
+                            }
+                            }
+                            finally
+                            {
+                                if (rptCurrentPayment != null) { rptCurrentPayment.Close(); rptCurrentPayment.Dispose(); }
+                                if (rptCurrent != null) { rptCurrent.Close(); rptCurrent.Dispose(); }
                             }
                             // The splash screen is hidden here on success and in the catch block
                             // on failure.
