@@ -25,10 +25,14 @@ namespace AuditaNET.Forms.Talvatec
                         LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo oCompaniaInfo = new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo();
                         oCompaniaInfo = BalGeneral.GetCompaniaInfo();
                         string RFC = oCompaniaInfo.Rfc;
-                        System.Windows.Forms.FolderBrowserDialog dialog = new System.Windows.Forms.FolderBrowserDialog();
-                        if (dialog.ShowDialog() != System.Windows.Forms.DialogResult.OK || string.IsNullOrWhiteSpace(dialog.SelectedPath))
-                            return;
-                        string FinalFileName = System.IO.Path.Combine(dialog.SelectedPath, RFC);
+                        string selectedPath;
+                        using (System.Windows.Forms.FolderBrowserDialog dialog = new System.Windows.Forms.FolderBrowserDialog())
+                        {
+                            if (dialog.ShowDialog() != System.Windows.Forms.DialogResult.OK || string.IsNullOrWhiteSpace(dialog.SelectedPath))
+                                return;
+                            selectedPath = dialog.SelectedPath;
+                        }
+                        string FinalFileName = System.IO.Path.Combine(selectedPath, RFC);
                         if (!string.IsNullOrWhiteSpace(FinalFileName))
                         {
                             System.DateTime _F_Inicial = this.FirstDate.DateTime;
