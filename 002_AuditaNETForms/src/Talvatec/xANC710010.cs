@@ -293,7 +293,14 @@ namespace AuditaNET.Forms.Talvatec
             finally
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINALLY" });
-                VerifySelectProject(OrgProjectId);
+                try
+                {
+                    VerifySelectProject(OrgProjectId);
+                }
+                catch (Exception exp)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = string.Format("exportTodosTiposComprobantes: {0}", exp.Message) });
+                }
             }
         }
 
@@ -340,9 +347,16 @@ namespace AuditaNET.Forms.Talvatec
                 // FINALLY is always raised, on success, error or cancel. The form handler depends
                 // on it to re-enable events, reset the cursor and hide the splash.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINALLY" });
-                // This runs after FINALLY is raised. If it throws, the exception leaves the
-                // finally block on the worker thread.
-                VerifySelectProject(OrgProjectId);
+                // This runs after FINALLY is raised. If it throws, the error is reported through
+                // the callback.
+                try
+                {
+                    VerifySelectProject(OrgProjectId);
+                }
+                catch (Exception exp)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = string.Format("exportTodosTiposComprobantes: {0}", exp.Message) });
+                }
             }
         }
         /// <summary>
@@ -387,7 +401,14 @@ namespace AuditaNET.Forms.Talvatec
             finally
             {
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINALLY" });
-                VerifySelectProject(OrgProjectId);
+                try
+                {
+                    VerifySelectProject(OrgProjectId);
+                }
+                catch (Exception exp)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", MssgError = string.Format("exportTodosTiposComprobantes: {0}", exp.Message) });
+                }
             }
         }
         /// <summary>
@@ -525,9 +546,9 @@ namespace AuditaNET.Forms.Talvatec
                     this.TempGridCheckMarkSelection2.SelectAll();
                 }
             }
-            catch (Exception)
+            catch (Exception exp)
             {
-
+                MessageBox.Show(exp.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
 
@@ -588,7 +609,7 @@ namespace AuditaNET.Forms.Talvatec
                     case "ERROR":
                         bEnableEvents = true;
                         Splash.Hide();
-                        MessageBox.Show(e.Response.StrValue, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                        MessageBox.Show(string.IsNullOrEmpty(e.Response.MssgError) ? e.Response.StrValue : e.Response.MssgError, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                         break;
                     case "MSSGBX":
                         MessageBox.Show(e.Response.StrValue, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
