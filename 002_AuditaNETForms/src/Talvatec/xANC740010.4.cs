@@ -267,7 +267,7 @@ namespace AuditaNET.Forms.Talvatec
                         {
                             CLS_gMaestraSAT_BAL gMaestraBAL = new CLS_gMaestraSAT_BAL();
                             gMaestraInfo =
-                                gMaestraBAL.GetEntityObjects(Convert.ToInt32(gridView1.GetFocusedRowCellValue(TmpGridClmn)));
+                                gMaestraBAL.GetEntityObjects(Convert.ToInt32(row["ID"]));
 
                             // A plain UUID text is 36 characters; longer values have their XML
                             // loaded separately by that value before the form is shown.
@@ -366,11 +366,16 @@ namespace AuditaNET.Forms.Talvatec
                                     gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
                             }
 
-                            new CLS_Report().PerformReport(ReportInfo.Id, parameterValues, 0);
-
-                            // The QR code stored for the report is removed once the report has
-                            // run.
-                            QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                            try
+                            {
+                                new CLS_Report().PerformReport(ReportInfo.Id, parameterValues, 0);
+                            }
+                            finally
+                            {
+                                // The QR code stored for the report is removed once the report has
+                                // run or failed.
+                                QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                            }
                         }
                     }
                 }
@@ -443,10 +448,10 @@ namespace AuditaNET.Forms.Talvatec
                                         "Descarga OK", gMaestraInfo.Origen, "");
                                 }
                             }
-                        }
 
-                        MessageBox.Show("Archivos descargados.", "Información",
-                            MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                            MessageBox.Show("Archivos descargados.", "Información",
+                                MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                        }
                     }
                 }
                 catch (Exception exception)
@@ -497,6 +502,8 @@ namespace AuditaNET.Forms.Talvatec
 
                             ReportDocument reportRecibo = CLS_Report.LoadRPT(report_pathRecibos, null);
                             ReportDocument reportComprobante = CLS_Report.LoadRPT(report_pathComprobante, null);
+                            try
+                            {
 
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
@@ -547,7 +554,7 @@ namespace AuditaNET.Forms.Talvatec
                                             file_attach_info.FileData);
 
                                         CLS_BitacoraBAL.PushBitacora("Descargas de PDF",
-                                            string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0,
+                                            string.Format("{0}-{1}.PDF", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0,
                                             "Descarga OK", gMaestraInfo.TipoComprobante, "");
                                     }
                                 }
@@ -573,15 +580,19 @@ namespace AuditaNET.Forms.Talvatec
                                 QRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
                             }
 
-                            // The templates are closed only after all rows are done, because every
-                            // row reuses them.
-                            reportRecibo.Close();
-                            reportRecibo.Dispose();
-                            reportRecibo = null;
+                            }
+                            finally
+                            {
+                                // The templates are closed after all rows are done or a row fails,
+                                // because every row reuses them.
+                                reportRecibo.Close();
+                                reportRecibo.Dispose();
+                                reportRecibo = null;
 
-                            reportComprobante.Close();
-                            reportComprobante.Dispose();
-                            reportComprobante = null;
+                                reportComprobante.Close();
+                                reportComprobante.Dispose();
+                                reportComprobante = null;
+                            }
 
                             Splash.Hide();
                             MessageBox.Show("Archivos descargados.", "Información",
@@ -641,7 +652,7 @@ namespace AuditaNET.Forms.Talvatec
                         D.ShowDialog();
                         string FinalFileName = String.Format("ReciboDeNominas");
 
-                        if (!String.IsNullOrWhiteSpace(FinalFileName))
+                        if (!String.IsNullOrWhiteSpace(D.SelectedPath))
                         {
                             DateTime _F_Inicial = FirstDate.DateTime;
                             DateTime  _F_Final  = LastDate.DateTime;
@@ -652,18 +663,18 @@ namespace AuditaNET.Forms.Talvatec
                                 _EntFed = getEntFed(_EntFed);
                             }
 
-                            if (!Directory.Exists(FinalFileName))
+                            string DirectoryName = Path.Combine(D.SelectedPath, info.Rfc);
+                            if (!Directory.Exists(DirectoryName))
                             {
                                 try
                                 {
-                                    Directory.CreateDirectory(FinalFileName);
+                                    Directory.CreateDirectory(DirectoryName);
                                 }
                                 catch (Exception ee)
                                 {
                                     throw ee;
                                 }
                             }
-                            string DirectoryName = Path.Combine(D.SelectedPath, info.Rfc);
 
                              // The period dates pass through a "yyyy-MM-dd" string to drop the
                              // time of day, so a pick at 14:30 becomes midnight of that day and
