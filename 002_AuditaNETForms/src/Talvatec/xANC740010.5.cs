@@ -161,9 +161,9 @@ namespace AuditaNET.Forms.Talvatec
                         }
                         if (dr[0].Table.Columns.Contains(NewColumn))
                         {
-                            // A DBNull value in the half-year column would make Convert.ToInt32
-                            // throw.
-                            ProyectoID = Convert.ToInt32(dr[0][NewColumn]);
+                            // A DBNull or empty value in the half-year column leaves the result
+                            // at 0.
+                            int.TryParse(Convert.ToString(dr[0][NewColumn]), out ProyectoID);
                         }
                     }
                 }
@@ -371,6 +371,7 @@ namespace AuditaNET.Forms.Talvatec
                     
                     if (NextFile)
                     {
+                        if (workbook != null) workbook.Dispose();
                         workbook = new XLWorkbook();
                         FinalFileName = _finalName;
                         string tempMes = _date.Month.ToString().Length < 2 ? string.Format("0{0}", _date.Month.ToString()) : _date.Month.ToString();
@@ -525,10 +526,10 @@ namespace AuditaNET.Forms.Talvatec
 
                     #endregion
 
-                    // FinalFileName is cleared after the final day, so the finally block always
-                    // passes null to ShowFileExport once the loop completes normally.
-                    if (_date == fecha_final) { System.Windows.Forms.MessageBox.Show("Proceso Finalizado.", "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information); FinalFileName = null; }
+                    // A completion message is shown after the final day.
+                    if (_date == fecha_final) { System.Windows.Forms.MessageBox.Show("Proceso Finalizado.", "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information); }
                 }
+                if (workbook != null) workbook.Dispose();
             }
             catch (Exception ex)
             {
@@ -544,8 +545,15 @@ namespace AuditaNET.Forms.Talvatec
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "HIDESPLASH" });
                     // Restores the project that was active before the export, since
                     // VerifySelectProject changes the CONFIG connection strings globally. This
-                    // call can itself throw inside finally.
-                    VerifySelectProject(ProyectSelected);
+                    // call can itself throw inside finally; its failure is reported as an error.
+                    try
+                    {
+                        VerifySelectProject(ProyectSelected);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                    }
                 }
                 if (!isMulti) ShowFileExport(FinalFileName);
             }
