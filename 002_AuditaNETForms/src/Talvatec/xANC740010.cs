@@ -622,10 +622,6 @@ namespace AuditaNET.Forms.Talvatec
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "LOADGRID", TableValue = ResultsData });
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "NOWAITGRID" });
-                CallBack.FireEvent(new CLS_BackgroundResponseInfo()
-                {
-                    StepCustom = "STOPTIMER"
-                });
 
             }
             catch (Exception EX)
@@ -633,17 +629,25 @@ namespace AuditaNET.Forms.Talvatec
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
                     StepCustom = "ERROR",
-                    MssgGral = EX.Message
+                    StrValue = EX.Message
                 });
             }
             finally
             {
-                // The status message is cleared on every path. This method does not raise FINALLY,
-                // so re-enabling events relies on ERROR, or on nothing when it succeeds.
+                // The status message is cleared on every path, and STOPTIMER and FINALLY are raised
+                // on every path so the timer stops and events are turned back on.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo()
                 {
                     StepCustom = "PROGRAMMESSAGE",
                     MssgGral = string.Empty
+                });
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                {
+                    StepCustom = "STOPTIMER"
+                });
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo()
+                {
+                    StepCustom = "FINALLY"
                 });
             }
         }
