@@ -191,7 +191,7 @@ namespace AuditaNET.Forms.Utilerias
                         {
                             foreach (var cell in rangeRow.Cells())
                             {
-                                if (primerCol == 0)
+                                if (primerCol == 0 || cell.Address.ColumnNumber < primerCol)
                                 {   
                                     //Asignamos el número de columna inicial
                                     primerCol = cell.Address.ColumnNumber;
@@ -272,7 +272,7 @@ namespace AuditaNET.Forms.Utilerias
                     dtcomprobantesConvertidos.TableName = BancoName +" CTA "+ NumCuenta;
                 }
                 dtcomprobantesConvertidos.Columns.Add(new DataColumn("Banco", System.Type.GetType("System.String")));
-                dtcomprobantesConvertidos.Columns.Add(new DataColumn("Cuenta", System.Type.GetType("System.Double")));
+                dtcomprobantesConvertidos.Columns.Add(new DataColumn("Cuenta", System.Type.GetType("System.String")));
                 dtcomprobantesConvertidos.Columns.Add(new DataColumn("Fecha Operación", System.Type.GetType("System.String")));
                 dtcomprobantesConvertidos.Columns.Add(new DataColumn("Descripción", System.Type.GetType("System.String")));
                 dtcomprobantesConvertidos.Columns.Add(new DataColumn("Fecha Valor", System.Type.GetType("System.String")));
@@ -340,7 +340,7 @@ namespace AuditaNET.Forms.Utilerias
                                 indexD++;
                             }
                             drnew["Banco"] = BancoName;
-                            drnew["Cuenta"] = Convert.ToDouble(NumCuenta);
+                            drnew["Cuenta"] = NumCuenta;
                             drnew["Fecha Operación"] = Convert.ToDateTime(dr["FECHA"].ToString()).ToString("dd/MM/yy");
                             drnew["Descripción"] = dr["DESCRIPCIÓN"].ToString();
                             drnew["Fecha Valor"] = Convert.ToDateTime(dr["FECHA"].ToString()).ToString("dd/MM/yy");
@@ -427,7 +427,7 @@ namespace AuditaNET.Forms.Utilerias
                                 indexD++;
                             }
                             drnew["Banco"] = BancoName;
-                            drnew["Cuenta"] = Convert.ToDouble(NumCuenta);
+                            drnew["Cuenta"] = NumCuenta;
                             drnew["Fecha Operación"] = Convert.ToDateTime(dr["FECHAOPERACIÓN"].ToString()).ToString("dd/MM/yy");
                             drnew["Descripción"] = dr["CONCEPTO"].ToString() + " " + dr["REFERENCIA"].ToString() + " " + dr["REFERENCIAAMPLIADA"].ToString();
                             drnew["Fecha Valor"] = Convert.ToDateTime(dr["FECHAVALOR"].ToString()).ToString("dd/MM/yy");
@@ -482,7 +482,7 @@ namespace AuditaNET.Forms.Utilerias
                                 indexD++;
                             }
                             drnew["Banco"] = BancoName;
-                            drnew["Cuenta"] = Convert.ToDouble(NumCuenta);
+                            drnew["Cuenta"] = NumCuenta;
                             drnew["Fecha Operación"] = Convert.ToDateTime(dr["FECHA CONTABLE"].ToString()).ToString("dd/MM/yy");
                             drnew["Descripción"] = dr["NARRATIVA"].ToString() + " " + dr["REFERENCIA DE CLIENTE"].ToString();
                             drnew["Fecha Valor"] = Convert.ToDateTime(dr["FECHA VALOR"].ToString()).ToString("dd/MM/yy");
@@ -1138,6 +1138,7 @@ namespace AuditaNET.Forms.Utilerias
                       
                       DirectorioDeSalidabuttonEdit.Text = FBD.SelectedPath;
                     }
+                    FBD.Dispose();
                 }
                 catch (Exception ex)
                 {
