@@ -133,6 +133,7 @@ namespace AuditaNET.Forms.Utilerias
 
                             fbd.ShowDialog();
                             strSelectedPath = fbd.SelectedPath;
+                            fbd.Dispose();
 
                             // Cancelling a fresh dialog leaves SelectedPath empty, so nothing is
                             // written and no message is shown.
@@ -173,9 +174,9 @@ namespace AuditaNET.Forms.Utilerias
                                         {
                                             // A failure of one invoice is caught here so the loop
                                             // goes on with the rest of the selection.
-                                            mensaje = $"La factura con UUID [{gMaestraCFDInfoNew.uuid}] " +
+                                            mensaje += $"La factura con UUID [{gMaestraCFDInfoNew.uuid}] " +
                                                 $"no contiene XML. Algunas veces el SAT no devuelve el XML de las facturas. " +
-                                                $"Favor de revisar en el portal de contribuyente del SAT. {ex.Message} {ex.StackTrace}";
+                                                $"Favor de revisar en el portal de contribuyente del SAT. {ex.Message} {ex.StackTrace}{Environment.NewLine}";
                                         }
 
                                     }
