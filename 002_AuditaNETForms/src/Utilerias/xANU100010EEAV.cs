@@ -460,13 +460,17 @@ namespace AuditaNET.Forms.Utilerias
                     string finalpath = string.Empty;
                     string ccEmisor = string.Empty;
 
+                    string rfcEmisor = (string)Invoke(new Func<string>(() => RFCEmisortextEdit.Text));
+                    string rfcReceptor = (string)Invoke(new Func<string>(() => RFCReceptortextEdit.Text));
+                    bool fullMonth = (bool)Invoke(new Func<bool>(() => FullMonthcheckEdit.Checked));
+
                     #endregion Declaracion de Variables
 
                     
                     // Output folder: <root>\<year>\<month name>. It is created when it does not
                     // exist.
-                    finalpath = System.IO.Path.Combine(outXLSPath, AniospinEdit.EditValue.ToString());
-                    finalpath = System.IO.Path.Combine(finalpath, MescomboBoxEdit.SelectedItem.ToString());
+                    finalpath = System.IO.Path.Combine(outXLSPath, Anio.ToString());
+                    finalpath = System.IO.Path.Combine(finalpath, Mes);
 
                     //Comprueba Directorio de salida.
                     if (!System.IO.Directory.Exists(finalpath))
@@ -483,25 +487,25 @@ namespace AuditaNET.Forms.Utilerias
 
                     // The tax ID goes into the file name only when exactly one of the two filters
                     // is filled. FormIsValid already rejects having both.
-                    if (string.IsNullOrWhiteSpace(RFCEmisortextEdit.Text) && !string.IsNullOrWhiteSpace(RFCReceptortextEdit.Text))
+                    if (string.IsNullOrWhiteSpace(rfcEmisor) && !string.IsNullOrWhiteSpace(rfcReceptor))
                     {
-                        ccEmisor = "_[RFCCliente-" + (RFCReceptortextEdit.Text) + "]";
+                        ccEmisor = "_[RFCCliente-" + (rfcReceptor) + "]";
                     }
-                    if (!string.IsNullOrWhiteSpace(RFCEmisortextEdit.Text) && string.IsNullOrWhiteSpace(RFCReceptortextEdit.Text))
+                    if (!string.IsNullOrWhiteSpace(rfcEmisor) && string.IsNullOrWhiteSpace(rfcReceptor))
                     {
-                        ccEmisor = "_[RFCProveedor-" + (RFCEmisortextEdit.Text) + "]"; 
+                        ccEmisor = "_[RFCProveedor-" + (rfcEmisor) + "]"; 
                     }
 
-                    if (FullMonthcheckEdit.Checked)
+                    if (fullMonth)
                     {
                         // Full month gives, for example,
                         // "<folder>\Origen_Tipo_[RFCCliente-X]_Marzo_2024.xls". A partial range
                         // also adds "[5-20]" from the first and last day.
-                        outXLSFileAll = string.Format(@"{0}\{1}_{2}{5}_{3}_{4}.xls", finalpath, Origen, TipoComprobante, mes, anio, ccEmisor);
+                        outXLSFileAll = string.Format(@"{0}\{1}_{2}{5}_{3}_{4}.xls", finalpath, Origen, TipoComprobante, Mes, Anio, ccEmisor);
                     }
                     else
                     {
-                        outXLSFileAll = string.Format(@"{0}\{1}_{2}{7}_{3}[{5}-{6}]_{4}.xls", finalpath, Origen, TipoComprobante, mes, anio, FechaInicial.Day, FechaFinal.Day, ccEmisor);
+                        outXLSFileAll = string.Format(@"{0}\{1}_{2}{7}_{3}[{5}-{6}]_{4}.xls", finalpath, Origen, TipoComprobante, Mes, Anio, FechaInicial.Day, FechaFinal.Day, ccEmisor);
                     }
 
                     // -----------------------------------------------------------
@@ -538,7 +542,7 @@ namespace AuditaNET.Forms.Utilerias
 
                         // The query runs once per day. A null or empty result writes no sheet for
                         // that day.
-                        Info2ExcelDT = bal.GetEntityObjectsbyMesAñoExportExcelDaybyDay(MescomboBoxEdit.SelectedItem.ToString(), Convert.ToInt32(AniospinEdit.EditValue), false, fieldNames, OrigenbuttonEdit.Text, fecha, TipoDocumentobuttonEdit.Text, RFCEmisortextEdit.Text, RFCReceptortextEdit.Text);
+                        Info2ExcelDT = bal.GetEntityObjectsbyMesAñoExportExcelDaybyDay(Mes, Anio, false, fieldNames, Origen, fecha, TipoComprobante, rfcEmisor, rfcReceptor);
 
                         if ((Info2ExcelDT != null) && (Info2ExcelDT.Rows.Count > 0))
                         {
@@ -701,7 +705,7 @@ namespace AuditaNET.Forms.Utilerias
                     #region Abrir Archivo
                     if (System.IO.File.Exists(outXLSFileAll))
                     {
-                        if (MessageBox.Show(string.Format("Información exportada, ¿Desea abrir el archivo Excel?\n"), "Seleccione una opción", MessageBoxButtons.YesNo) == DialogResult.Yes)
+                        if ((DialogResult)Invoke(new Func<DialogResult>(() => MessageBox.Show(this, string.Format("Información exportada, ¿Desea abrir el archivo Excel?\n"), "Seleccione una opción", MessageBoxButtons.YesNo))) == DialogResult.Yes)
                         {
                             try
                             {
@@ -757,13 +761,16 @@ namespace AuditaNET.Forms.Utilerias
                 {
                     string outXLSFile = string.Empty;
                     string FinalFileName = string.Empty;
+                    string rfcEmisor = (string)Invoke(new Func<string>(() => RFCEmisortextEdit.Text));
+                    string rfcReceptor = (string)Invoke(new Func<string>(() => RFCReceptortextEdit.Text));
+                    bool fullMonth = (bool)Invoke(new Func<bool>(() => FullMonthcheckEdit.Checked));
                     string finalpath = string.Empty;
                     string ccEmisor = string.Empty;
 
                     
 
-                    finalpath = System.IO.Path.Combine(outXLSPath, AniospinEdit.EditValue.ToString());
-                    finalpath = System.IO.Path.Combine(finalpath, MescomboBoxEdit.SelectedItem.ToString());
+                    finalpath = System.IO.Path.Combine(outXLSPath, Anio.ToString());
+                    finalpath = System.IO.Path.Combine(finalpath, Mes);
 
                     //Comprueba Directorio de salida.
                     if (!System.IO.Directory.Exists(finalpath))
@@ -778,25 +785,25 @@ namespace AuditaNET.Forms.Utilerias
                         }
                     }
 
-                    if (string.IsNullOrWhiteSpace(RFCEmisortextEdit.Text) && !string.IsNullOrWhiteSpace(RFCReceptortextEdit.Text))
+                    if (string.IsNullOrWhiteSpace(rfcEmisor) && !string.IsNullOrWhiteSpace(rfcReceptor))
                     {
-                        ccEmisor = "_[RFCCliente-" + (RFCReceptortextEdit.Text) + "]";
+                        ccEmisor = "_[RFCCliente-" + (rfcReceptor) + "]";
                     }
-                    if (!string.IsNullOrWhiteSpace(RFCEmisortextEdit.Text) && string.IsNullOrWhiteSpace(RFCReceptortextEdit.Text))
+                    if (!string.IsNullOrWhiteSpace(rfcEmisor) && string.IsNullOrWhiteSpace(rfcReceptor))
                     {
-                        ccEmisor = "_[RFCProveedor-" + (RFCEmisortextEdit.Text) + "]";
+                        ccEmisor = "_[RFCProveedor-" + (rfcEmisor) + "]";
                     }
 
-                    if (FullMonthcheckEdit.Checked)
+                    if (fullMonth)
                     {
                         // Template whose "@Day" and "@Parte" markers are replaced per file. For
                         // example, day 5, part 2 becomes "..._5-Marzo_2024_parte2.xls", and a
                         // single-part day drops "@Parte".
-                        FinalFileName = string.Format(@"{0}\{1}_{2}{5}_@Day{3}_{4}@Parte.xls", finalpath, Origen, TipoComprobante, mes, anio, ccEmisor);
+                        FinalFileName = string.Format(@"{0}\{1}_{2}{5}_@Day{3}_{4}@Parte.xls", finalpath, Origen, TipoComprobante, Mes, Anio, ccEmisor);
                     }
                     else
                     {
-                        FinalFileName = string.Format(@"{0}\{1}_{2}{7}_@Day{3}[{5}-{6}]_{4}@Parte.xls", finalpath, Origen, TipoComprobante, mes, anio, FechaInicial.Day, FechaFinal.Day, ccEmisor);
+                        FinalFileName = string.Format(@"{0}\{1}_{2}{7}_@Day{3}[{5}-{6}]_{4}@Parte.xls", finalpath, Origen, TipoComprobante, Mes, Anio, FechaInicial.Day, FechaFinal.Day, ccEmisor);
                     }
                     // -----------------------------------------------------------
                     callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "SHOWPROGRESS"});
@@ -828,7 +835,7 @@ namespace AuditaNET.Forms.Utilerias
                         CLS_gMaestraSAT_BAL bal = new CLS_gMaestraSAT_BAL();
                         CLS_gMaestraSATFieldNames fieldNames = new CLS_gMaestraSATFieldNames();
 
-                        Info2ExcelDT = bal.GetEntityObjectsbyMesAñoExportExcelDaybyDay(MescomboBoxEdit.SelectedItem.ToString(), Convert.ToInt32(AniospinEdit.EditValue), false, fieldNames, OrigenbuttonEdit.Text, fecha, TipoDocumentobuttonEdit.Text, RFCEmisortextEdit.Text, RFCReceptortextEdit.Text);
+                        Info2ExcelDT = bal.GetEntityObjectsbyMesAñoExportExcelDaybyDay(Mes, Anio, false, fieldNames, Origen, fecha, TipoComprobante, rfcEmisor, rfcReceptor);
 
                         if ((Info2ExcelDT != null) && (Info2ExcelDT.Rows.Count > 0))
                         {
