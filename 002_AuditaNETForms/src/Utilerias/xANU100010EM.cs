@@ -88,6 +88,9 @@ namespace AuditaNET.Forms.Utilerias
         public bool incXML = false;
         public bool incPDF = false;
 
+        private string rfcEmisorExport = string.Empty;
+        private string rfcReceptorExport = string.Empty;
+
         private System.ComponentModel.IContainer components = null;
 
         public xANU100010EM()
@@ -252,6 +255,8 @@ namespace AuditaNET.Forms.Utilerias
                             // The worker thread gets the month, year, origin, dates, type and
                             // output path as captured values, so the export runs with the choices
                             // made at the moment the button was pressed.
+                            rfcEmisorExport = RFCEmisortextEdit.Text;
+                            rfcReceptorExport = RFCReceptortextEdit.Text;
                             callback.RunMethod(new Thread(() => BeginProcessExportacionMasiva_XML_PDF(mesCon, anioCon, origenCon, FIniCon, FFinCon, tipoComprobante, FinalPath, _incluirXML, _incluirPDF)));
                         }
                     }
@@ -502,8 +507,8 @@ namespace AuditaNET.Forms.Utilerias
                         CLS_gMaestraSAT_BAL dtBAL = new CLS_gMaestraSAT_BAL();
                         CLS_gMaestraSATFieldNames dtInfo = new CLS_gMaestraSATFieldNames();
 
-                        Info2ExportDT = dtBAL.GetEntityObjectsbyMesAñoExportExcelDaybyDay(MescomboBoxEdit.SelectedItem.ToString(),
-                            Convert.ToInt32(AniospinEdit.EditValue), false, dtInfo, OrigenbuttonEdit.Text, day, TipoDocumentobuttonEdit.Text, RFCEmisortextEdit.Text, RFCReceptortextEdit.Text
+                        Info2ExportDT = dtBAL.GetEntityObjectsbyMesAñoExportExcelDaybyDay(Mes,
+                            Anio, false, dtInfo, Origen, day, TipoComprobante, rfcEmisorExport, rfcReceptorExport
                             );
 
                         // A null table and an empty table are handled the same way: the day is
@@ -577,7 +582,7 @@ namespace AuditaNET.Forms.Utilerias
                     {
                         descargados = "No se encontró información en el periodo seleccionado.";
                     }
-                    callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESSEXPORT", DictionaryList = new List<DictionaryEntry>() { new DictionaryEntry("Progreso", i), new DictionaryEntry("Total", differenceInDays + 1) }, StrValue = string.Format(@"Proceso Finalizado") });
+                    callback.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESSEXPORT", DictionaryList = new List<DictionaryEntry>() { new DictionaryEntry("Progreso", i - 1), new DictionaryEntry("Total", differenceInDays + 1) }, StrValue = string.Format(@"Proceso Finalizado") });
                     callback.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "MESSAGEMEM", StrValue = string.Format(@"Proceso Finalizado") });
                     callback.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "MESSAGE", StrValue = string.Format(@"Proceso Finalizado") });
 
@@ -682,7 +687,10 @@ namespace AuditaNET.Forms.Utilerias
                     // Both report templates are loaded for every document, and both are closed and
                     // disposed at the end of this method.
                     ReportDocument rptDocDosVersiones = CLS_Report.LoadRPT(rptReciboNomina, null);
-                    ReportDocument rptDocCuatroVersiones = CLS_Report.LoadRPT(rptComprobante, null);
+                    ReportDocument rptDocCuatroVersiones = null;
+                    try
+                    {
+                    rptDocCuatroVersiones = CLS_Report.LoadRPT(rptComprobante, null);
 
                     string fileName = string.Format("{0}.PDF", gMaestraInfo.uuid);
                     string _filePath = Path.Combine(filePath, "PDFs");
@@ -721,11 +729,15 @@ namespace AuditaNET.Forms.Utilerias
 
                         fileAttachInfo = fileAttach.GetFileAttach(gMaestraInfo.IdPDF, true);
                         // An attachment lookup that returns null or an Id of 0 writes no file and
-                        // no log entry, and the caller still counts it as downloaded.
+                        // no log entry, and throws so the caller does not count it as downloaded.
                         if (fileAttachInfo != null && fileAttachInfo.Id > 0)
                         {
                             CLS_FileAccess.WriteFile(finalPath, fileAttachInfo.FileData);
                             CLS_Bitacora_BAL.pushBitacoraSAT(@"Descargas de PDF", string.Format(@"{0}-{1}-{2}.PDF", gMaestraInfo.uuid, gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, @"Descarga OK", gMaestraInfo.Origen, "");
+                        }
+                        else
+                        {
+                            throw new Exception(string.Format("No se encontró el PDF adjunto del documento {0}.", gMaestraInfo.uuid));
                         }
                     }
                     else
@@ -745,15 +757,22 @@ namespace AuditaNET.Forms.Utilerias
                         rptDocCurrent.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, finalPath);
                         CLS_Bitacora_BAL.pushBitacoraSAT(@"Descargas de PDF", string.Format(@"{0}-{1}-{2}.PDF", gMaestraInfo.uuid, gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, @"Descarga OK", gMaestraInfo.Origen, "");
                     }
-                    // The QR key is deleted and both reports are disposed only on the success
-                    // path. An exception skips these lines.
-                    qrBal.DeleteQRCode(99, gMaestraInfo.ID);
+                    }
+                    finally
+                    {
+                    // Both reports are disposed and the QR key is deleted whether or not the
+                    // export succeeded.
                     rptDocDosVersiones.Close();
                     rptDocDosVersiones.Dispose();
                     rptDocDosVersiones = null;
+                    if (rptDocCuatroVersiones != null)
+                    {
                     rptDocCuatroVersiones.Close();
                     rptDocCuatroVersiones.Dispose();
                     rptDocCuatroVersiones = null;
+                    }
+                    new CLS_QRCodeBAL().DeleteQRCode(99, gMaestraInfo.ID);
+                    }
                 }
             }
             catch (Exception ex)
