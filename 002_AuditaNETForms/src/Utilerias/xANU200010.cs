@@ -289,9 +289,9 @@ namespace AuditaNET.Forms.Utilerias
                 {
                     case "ERROR":
                         {
-                            // Shows MssgDet, while the worker fills MssgError when it reports a
+                            // Shows MssgError, which the worker fills when it reports a
                             // failure.
-                            MessageBox.Show(string.Format("El proceso terminó con errores {0}", e.Response.MssgDet), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Stop);
+                            MessageBox.Show(string.Format("El proceso terminó con errores {0}", e.Response.MssgError), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Stop);
                         }
                         break;
                     case "SHOWLOADING":
@@ -321,9 +321,9 @@ namespace AuditaNET.Forms.Utilerias
                         break;
                     case "MESSAGE":
                         {
-                            // Displays StrValue. Progress events fill MssgDet instead, so this
-                            // case shows whatever StrValue holds.
-                            base.SetProgramMessage(e.Response.StrValue);
+                            // Displays MssgDet, which progress events fill with the
+                            // progress text.
+                            base.SetProgramMessage(e.Response.MssgDet);
                         }
                         break;
 
