@@ -9,6 +9,7 @@ using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.Controls;
 using System;
 using System.Data;
+using System.Globalization;
 using System.Threading;
 using System.Windows.Forms;
 
@@ -45,11 +46,11 @@ namespace AuditaNET.Forms.Utilerias
                 SetProgramMessage("Cargando datos...");
 
                 Callback.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "SHOWLOADING" });
-                // Both dates are sent as "yyyy/MM/dd" text, for example 2024/03/01. The culture's
-                // date separator may replace the slashes, because the pattern uses them unescaped.
-                var fechaInicio = FhaInidateEdit.DateTime.ToString("yyyy/MM/dd");
+                // Both dates are sent as "yyyy/MM/dd" text, for example 2024/03/01. The invariant
+                // culture keeps the slashes whatever the machine's date separator is.
+                var fechaInicio = FhaInidateEdit.DateTime.ToString("yyyy/MM/dd", CultureInfo.InvariantCulture);
                 
-                var fechaFin = FhaFindateEdit.DateTime.ToString("yyyy/MM/dd");
+                var fechaFin = FhaFindateEdit.DateTime.ToString("yyyy/MM/dd", CultureInfo.InvariantCulture);
                 // EditValue stays null until an origin is chosen, so ToString throws here; the
                 // catch reports that as "ERROR".
                 var Origen = OrigenbuttonEdit.EditValue.ToString(); 
@@ -182,6 +183,7 @@ namespace AuditaNET.Forms.Utilerias
                     // "HIDELOADING", which keeps a second run from starting over the same table.
                     RibbonControl.Enabled = false;
                     layoutControl1.Enabled = false;
+                    SecondCounter = 0; MinuteCounter = 0; HourCounter = 0;
                     Progresstimer.Start();
                     // DataSource is null until a query has been loaded, so dt can be null here.
                     var dt = (DataTable)ProductsGridControl.DataSource;
@@ -214,7 +216,7 @@ namespace AuditaNET.Forms.Utilerias
                 switch (e.Response.StepCustom)
                 {
                     case "ERROR":
-                        MessageBox.Show(string.Format("El proceso terminó con errores {0}", e.Response.MssgDet), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        MessageBox.Show(string.Format("El proceso terminó con errores {0}", e.Response.StrValue), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Error);
                         break;
                     case "SHOWLOADING":
                         // Event handling is switched off while the splash shows and is switched
@@ -360,8 +362,7 @@ namespace AuditaNET.Forms.Utilerias
 
         private void Progresstimer_Tick(object sender, EventArgs e)
         {
-            // The counters are never reset, so a second run keeps counting from where the first
-            // stopped.
+            // The counters are reset when a build starts, so each run counts from zero.
             SecondCounter++;
             // The counters roll over as a clock: 60 seconds make a minute and 60 minutes make an
             // hour. The timer ticks every 1000 ms, so a 3725-tick run shows 01:02:05.
