@@ -303,7 +303,7 @@ namespace AuditaNET.Forms.Utilerias
                 switch (e.Response.StepCustom)
                 {
                     case "ERROR":
-                        MessageBox.Show($"El proceso terminó con errores {e.Response.MssgDet}",
+                        MessageBox.Show($"El proceso terminó con errores {e.Response.StrValue}",
                                 "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Error);
                         break;
 
@@ -515,7 +515,7 @@ namespace AuditaNET.Forms.Utilerias
         {
             try
             {
-                string FileName = CLS_FileAccess.PerformSaveFileDialog("Guardar Excel", "Excel (2010) (.xls)|*.xls", ".xls");
+                string FileName = CLS_FileAccess.PerformSaveFileDialog("Guardar Excel", "Excel (2010) (.xlsx)|*.xlsx", ".xlsx");
 
                 #region - Exportación a Excel
                 if (!string.IsNullOrEmpty(FileName))
@@ -533,8 +533,8 @@ namespace AuditaNET.Forms.Utilerias
                         TextExportMode= TextExportMode.Value,
                         ExportType = ExportType.WYSIWYG
                     };
-                    // The file is written as xlsx content even though the dialog offers the .xls
-                    // extension.
+                    // The file is written as xlsx content, matching the extension the dialog
+                    // offers.
                     this.ProductsGridView.ExportToXlsx(FileName, advOptions);
 
 
@@ -563,8 +563,9 @@ namespace AuditaNET.Forms.Utilerias
 
                 #endregion
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
     }
