@@ -140,6 +140,9 @@ namespace AuditaNET.Forms.Utilerias
                     // re-enables them; the timer also runs until then.
                     RibbonControl.Enabled = false;
                     layoutControl1.Enabled = false;
+                    SecondCounter = 0;
+                    MinuteCounter = 0;
+                    HourCounter = 0;
                     Progresstimer.Start();
 
                     // The background job receives the same DataTable bound to the grid, so the
@@ -172,7 +175,7 @@ namespace AuditaNET.Forms.Utilerias
                 switch (e.Response.StepCustom)
                 {
                     case "ERROR":
-                        MessageBox.Show($"El proceso terminó con errores {e.Response.MssgDet}", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        MessageBox.Show($"El proceso terminó con errores {e.Response.StrValue} {e.Response.MssgDet}", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Error);
                         break;
                     
                     case "SHOWLOADING":
