@@ -81,12 +81,13 @@ namespace AuditaNET.Forms.Utilerias
             {
                 sWhere = string.Format("WHERE ORIGENSAT ='{0}' AND RFCRECEPTORSAT='{1}' AND TIPOCOMPROBANTESAT <>'PAGO' AND LEN(UUIDSAT)<=36", EscapeSqlLiteral(Origen), EscapeSqlLiteral(RFC));
             }
-            sWhere = string.Format("WHERE ORIGENSAT ='{0}' AND RFCEMISORSAT='{1}' AND TIPOCOMPROBANTESAT <>'PAGO' AND LEN(UUIDSAT)<=36", EscapeSqlLiteral(Origen), EscapeSqlLiteral(RFC));
 
             if (File.Exists(file))
             {
                 dsProjec.ReadXml(file);
             }
+            try
+            {
             foreach (DataTable var in dsProjec.Tables)
             {
                 // Only hub entries whose RFC matches the current company are gathered.
@@ -122,14 +123,22 @@ namespace AuditaNET.Forms.Utilerias
                     }
                 }
             }
-            // Loading the other projects rewrote the global CONFIG. Pointing it back at the
-            // project that was active when the form loaded makes the query below, and everything
-            // after this form, use that connection again.
-            VerifySelectProject(idProyectConcentrador);
+            }
+            finally
+            {
+                // Loading the other projects rewrote the global CONFIG. Pointing it back at the
+                // project that was active when the form loaded makes the query below, and everything
+                // after this form, use that connection again.
+                VerifySelectProject(idProyectConcentrador);
+            }
+            if (String.IsNullOrEmpty(sQ))
+            {
+                sQ = String.Format(@"select {0},{3} as Project  from [{1}].[dbo].[gmaestraSAt] {2} ", Campo_Como_IDENTIFICADOR, CONFIG.DbSystem, sWhere, CONFIG.ProjectCode);
+            }
 
 
             // The SELECT INTO runs on the connection of the project restored above. If no hub row
-            // matched, sQ is still empty and the statement has no inner query.
+            // matched, sQ reads only the current project.
             string sqltemporal = string.Format(" select * into #tempgMaestra from( {0} ) X ", sQ);
             // One invoice can come from several projects. Grouping on every visible column
             // collapses those copies into one row, and MAX picks a single Project code for it.
@@ -183,11 +192,13 @@ namespace AuditaNET.Forms.Utilerias
         /// </summary>
         public void Laucher(string Project,string UUID)
         {
-            Process proc = new Process();
+            using (Process proc = new Process())
+            {
             proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "AuditaNET.exe");
             string sArgs = string.Format("{0} {1} {2} {3} {4} ", QuoteArgument(gUsuario.Login), QuoteArgument(gUsuario.Password), "VERXML2", QuoteArgument(Project), QuoteArgument(UUID));
             proc.StartInfo.Arguments = sArgs;
             proc.Start();
+            }
         }
         /// <summary>
         /// Points the global CONFIG and all its connection strings at the given project. The side
