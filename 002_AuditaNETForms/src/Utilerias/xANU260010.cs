@@ -62,10 +62,11 @@ namespace AuditaNET.Forms.Utilerias
                 var FhaFinSAT = FhaFinDateEdit.DateTime.Date;
                 var FhaIniSAT = FhaIniDateEdit.DateTime.Date;
 
+                _FileName = null;
                 TableError = new DataTable();
                 crearColumnas();
 
-                var allDates = Enumerable.Range(0, 1 + FhaFinSAT.Subtract(FhaIniSAT).Days).Select(offset => FhaIniSAT.AddDays(offset)).ToList();
+                var allDates = Enumerable.Range(0, Math.Max(0, 1 + FhaFinSAT.Subtract(FhaIniSAT).Days)).Select(offset => FhaIniSAT.AddDays(offset)).ToList();
                 ProyectIdConcentrador = CONFIG.ProjectName;
                 string currentYear = FhaIniDateEdit.DateTime.Year.ToString();
                 string currentYearEnd = FhaFinDateEdit.DateTime.Year.ToString();
@@ -82,7 +83,10 @@ namespace AuditaNET.Forms.Utilerias
                 else
                 {
                     FolderBrowserDialog CopyFile = new FolderBrowserDialog();
-                    CopyFile.ShowDialog();
+                    if (CopyFile.ShowDialog() != DialogResult.OK)
+                    {
+                        return;
+                    }
                     fullPathstring = Path.Combine(CopyFile.SelectedPath, newFilename);
                 }
 
@@ -115,6 +119,7 @@ namespace AuditaNET.Forms.Utilerias
                 else
                 {
                     MessageBox.Show("No se encotro el XML config");
+                    return;
                 }
 
 
@@ -280,8 +285,8 @@ namespace AuditaNET.Forms.Utilerias
                 }
 
               
-                // When no company returned rows the file is never written, yet the email is still
-                // sent with this path and openfile still tries to open it.
+                // When no company returned rows the file is never written, so no email is sent
+                // and openfile is given no path.
                 if (Worbook.Worksheets.Count > 0)
                 {
                     Worbook.SaveAs(fullPathstring);
@@ -292,14 +297,14 @@ namespace AuditaNET.Forms.Utilerias
                 
 
 
-                if (SendEmail || EnviarCorreocheckEdit.Checked)
+                if ((SendEmail || EnviarCorreocheckEdit.Checked) && Worbook.Worksheets.Count > 0)
                 {
                     MessageToSplash("Por favor espere...", "Enviando Correo");
                     SendEmailReport(fullPathstring);
                     _FileName = fullPathstring;
                 }
 
-                _FileName = fullPathstring;
+                _FileName = Worbook.Worksheets.Count > 0 ? fullPathstring : null;
 
 
             }
