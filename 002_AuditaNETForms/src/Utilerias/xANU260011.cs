@@ -48,7 +48,7 @@ namespace AuditaNET.Forms.Utilerias
             {
                 FhaIniDateEdit.DateTime = FechaInicio;
                 FhaFinDateEdit.DateTime = FechaFin;
-                BuscarSimpleButton.PerformClick();
+                barButtonItem1_ItemClick(this, null);
             }
         }
 
@@ -61,7 +61,7 @@ namespace AuditaNET.Forms.Utilerias
                 DateTime FhaIniSAT = FhaIniDateEdit.DateTime.Date;
                 TableError = new DataTable();
                 crearColumnas();
-                List<DateTime> dates = Enumerable.Range(0, 1 + FhaFin.Subtract(FhaIniSAT).Days).Select(incremento => FhaIniSAT.AddDays(incremento)).ToList();
+                List<DateTime> dates = Enumerable.Range(0, Math.Max(0, 1 + FhaFin.Subtract(FhaIniSAT).Days)).Select(incremento => FhaIniSAT.AddDays(incremento)).ToList();
                 
                 #endregion
 
@@ -80,7 +80,8 @@ namespace AuditaNET.Forms.Utilerias
                     else
                     {
                         FolderBrowserDialog FDB = new FolderBrowserDialog();
-                        FDB.ShowDialog();
+                        if (FDB.ShowDialog() != DialogResult.OK)
+                            return;
                         DocuPath = Path.Combine(FDB.SelectedPath, NombreReporte);
                     }
 
@@ -98,7 +99,10 @@ namespace AuditaNET.Forms.Utilerias
                 if (File.Exists(pfilename))
                     dsxml.ReadXml(pfilename);
                 else
+                {
                     MessageBox.Show("No se encotro el XML config");
+                    return;
+                }
 
                 DataTable DTConfigMulti = dsxml.Tables[0].Copy();
                 DataTable DT = new DataTable();
@@ -207,10 +211,11 @@ namespace AuditaNET.Forms.Utilerias
                 }
                 if (wb.Worksheets.Count > 0)
                     wb.SaveAs(DocuPath);
-                if (SendEmail)
+                if (SendEmail && wb.Worksheets.Count > 0)
                 {
                     SendEmailReport(DocuPath);
                 }
+                wb.Dispose();
                 #endregion
 
 
@@ -660,7 +665,7 @@ namespace AuditaNET.Forms.Utilerias
                 DateTime FhaIniSAT = FhaIniDateEdit.DateTime.Date;
                 TableError = new DataTable();
                 crearColumnas();
-                List<DateTime> dates = Enumerable.Range(0, 1 + FhaFin.Subtract(FhaIniSAT).Days).Select(incremento => FhaIniSAT.AddDays(incremento)).ToList();
+                List<DateTime> dates = Enumerable.Range(0, Math.Max(0, 1 + FhaFin.Subtract(FhaIniSAT).Days)).Select(incremento => FhaIniSAT.AddDays(incremento)).ToList();
 
                 #endregion
 
@@ -700,7 +705,10 @@ namespace AuditaNET.Forms.Utilerias
                 if (File.Exists(pfilename))
                     dsxml.ReadXml(pfilename);
                 else
+                {
                     MessageBox.Show("No se encotro el XML config");
+                    return;
+                }
 
                 DataTable DTConfigMulti = dsxml.Tables[0].Copy();
                 DataRow[] DT2 = DTConfigMulti.Select("RFC = '" + CompanyInfo.Rfc + "'");
