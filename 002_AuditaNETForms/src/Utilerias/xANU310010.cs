@@ -180,6 +180,7 @@ namespace AuditaNET.Forms.Utilerias
         /// </summary>
         private void ConteoArchivos()
         {
+            bool HuboError = false;
             try
             {
                 ClosedXML.Excel.XLWorkbook xlw = null;
@@ -303,6 +304,7 @@ namespace AuditaNET.Forms.Utilerias
                     }
                     catch (Exception ex)
                     {
+                        HuboError = true;
                         CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", MssgError = string.Format("ConteoArchivos(): {0}", ex.Message) });
                     }
 
@@ -314,13 +316,15 @@ namespace AuditaNET.Forms.Utilerias
             }
             catch (Exception ex)
             {
+                HuboError = true;
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", MssgError = string.Format("ConteoArchivos(): {0}", ex.Message) });
             }
             finally
             {
-                // FINISHED is raised on every path, including after an ERROR, and also when no XML
+                // FINISHED is raised on every path except after an ERROR, including when no XML
                 // was found.
-                CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED", MssgGral = "Por favor espere..." });
+                if (!HuboError)
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED", MssgGral = "Por favor espere..." });
             }
         }
         /// <summary>
