@@ -365,9 +365,9 @@ namespace AuditaNET.Forms.Utilerias
                 }
                 else
                 {
-                    // Excel8 is the 97-2003 binary format. This is the format actually written,
-                    // whatever extension was chosen in the save dialog.
-                    workbook.SaveAs(FinalFileName, SpreadsheetGear.FileFormat.Excel8);
+                    // Excel8 is the 97-2003 binary format, written for .xls. OpenXMLWorkbook is
+                    // written when the extension chosen in the save dialog is .xlsx.
+                    workbook.SaveAs(FinalFileName, string.Equals(Path.GetExtension(FinalFileName), ".xlsx", StringComparison.OrdinalIgnoreCase) ? SpreadsheetGear.FileFormat.OpenXMLWorkbook : SpreadsheetGear.FileFormat.Excel8);
                     workbook.Close();
                 }
 
@@ -398,7 +398,18 @@ namespace AuditaNET.Forms.Utilerias
                 });
                 // ShowFileExport shows a message box, and with this call it runs on the export
                 // thread.
-                this.ShowFileExport(FinalFileName);
+                try
+                {
+                    this.ShowFileExport(FinalFileName);
+                }
+                catch (Exception ex)
+                {
+                    this.CallBack.FireEvent(new CLS_BackgroundResponseInfo
+                    {
+                        StepCustom = "ERROR",
+                        MssgGral = $"ExportToExcel: {ex.Message}"
+                    });
+                }
             }
 
         }
@@ -646,6 +657,7 @@ namespace AuditaNET.Forms.Utilerias
             if (listTable.Count > 0)
             {
                 var FinalFileName = this.CreateNameAndSelectPathFile();
+                if (string.IsNullOrEmpty(FinalFileName)) return;
                 CallBack.RunMethod(new Thread(() => ExportExcel(FinalFileName)));
             }
             else
