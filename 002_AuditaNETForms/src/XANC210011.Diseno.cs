@@ -645,7 +645,7 @@ namespace AuditaNET.Forms
             TipoComprobante.OptionsColumn.AllowSort = DevExpress.Utils.DefaultBoolean.True;
             TipoComprobante.OptionsFilter.AllowAutoFilter = false;
             TipoComprobante.OptionsFilter.AllowFilter = false;
-            TipoComprobante.UnboundType = DevExpress.Data.UnboundColumnType.DateTime;
+            TipoComprobante.UnboundType = DevExpress.Data.UnboundColumnType.Bound;
             TipoComprobante.Visible = true;
             TipoComprobante.VisibleIndex = 1;
             // 
