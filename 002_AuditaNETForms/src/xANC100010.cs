@@ -417,13 +417,13 @@ namespace AuditaNET.Forms
                             invoiceData.uuid = fRow["UUID"].ToString();
                             invoiceData.RFCEmisor = fRow["RFC Emisor"].ToString();
                             invoiceData.RFCReceptor = fRow["RFC Receptor"].ToString();
-                            invoiceData.RazonSocialEmisor = fRow["UUIRazón Social EmisorD"].ToString();
+                            invoiceData.RazonSocialEmisor = fRow["Razón Social Emisor"].ToString();
                             invoiceData.RazonSocialReceptor = fRow["Razón Social Receptor"].ToString();
                             invoiceData.FechaFacturacion = Convert.ToDateTime(fRow["Fecha de Emisión"]);
                             invoiceData.FechaTimbrado = Convert.ToDateTime(fRow["Fecha de Timbrado"]);
-                            // The "$" sign is stripped and commas become dots before conversion,
-                            // e.g. "$150,25" becomes "150.25".
-                            invoiceData.Total = Convert.ToDouble(fRow["Total"].ToString().Replace("$", "").Replace(",", "."));
+                            // The "$" sign and the comma thousands separators are stripped before
+                            // conversion, e.g. "$1,150.25" becomes "1150.25".
+                            invoiceData.Total = Convert.ToDouble(fRow["Total"].ToString().Replace("$", "").Replace(",", ""));
                             invoiceData.TipoComprobante = fRow["Tipo Comprobante"].ToString().ToUpper();
                             // The invoice is marked cancelled only when Estado equals "CANCELADO",
                             // ignoring case. Any other state saves it as not cancelled.
@@ -792,6 +792,7 @@ namespace AuditaNET.Forms
                 CLS_GeneralConfig_BAL gconfigBal = new CLS_GeneralConfig_BAL();
 
                 DataTable Resultados = CLS_SATBot.FormatTable();
+                ErroresSAT = CLS_SATBot.FormatTable();
 
                 bot.getResultsDataTable(SATwebBrowser, Resultados);
 
@@ -804,8 +805,8 @@ namespace AuditaNET.Forms
                     string folderName = bot.getFolder(SATwebBrowser);
 
                     // Rows without an XML link are remembered by index and registered later from
-                    // portal data. A failed download is skipped with continue, which also skips
-                    // the progress update for that row.
+                    // portal data. A failed download is recorded in ErroresSAT and skipped with
+                    // continue, which also skips the progress update for that row.
                     for (int i = 0; i < Resultados.Rows.Count; i++)
                     {
                         if (!String.IsNullOrEmpty(Resultados.Rows[i]["XML"].ToString()))
@@ -816,10 +817,12 @@ namespace AuditaNET.Forms
                             }
                             catch (System.TimeoutException)
                             {
+                                add2Table(Resultados.Rows[i], ErroresSAT);
                                 continue;
                             }
                             catch (Exception)
                             {
+                                add2Table(Resultados.Rows[i], ErroresSAT);
                                 continue;
                             }
                         }
@@ -855,7 +858,6 @@ namespace AuditaNET.Forms
                         CLS_gMaestraSAT_BAL gmaestraSATBal = new CLS_gMaestraSAT_BAL();
                         CLS_gComproanteSAT_BAL gcomprobanteBal = new CLS_gComproanteSAT_BAL();
                         string lastGuid = "";
-                        int num = 0;
 
                         ClientsDataset = new CLS_BookDataset("eClient", "1 > 2", null, gmaestraSATBal.ConnectionString);
                         SuppliersDataset = new CLS_BookDataset("eSupplier", "1 > 2", null, gmaestraSATBal.ConnectionString);
@@ -871,12 +873,10 @@ namespace AuditaNET.Forms
                                 SplashScreenManager2.SetWaitFormDescription(String.Format(" {0} de {1} comprobantes", pasada, Resultados.Rows.Count));
 
                                 Application.DoEvents();
-                                // invoiceData comes from the XML file. The log object is then
-                                // replaced, so anything GetXMLInfo set on the earlier one is
-                                // discarded.
-                                CLS_gMaestraInfo invoiceData = ioxml.GetXMLInfo(fi.FullName, ref bitacoraData);
+                                // invoiceData comes from the XML file. Each file starts with a
+                                // fresh log object, which GetXMLInfo may fill in.
                                 bitacoraData = new CLS_BitacoraInfo();
-                                bitacoraData = BitacoraBal.GetEntityObjects(num);
+                                CLS_gMaestraInfo invoiceData = ioxml.GetXMLInfo(fi.FullName, ref bitacoraData);
 
                                 LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante cmp = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(fi.FullName);                                
 
@@ -986,9 +986,9 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception exi)
                             {
-                                bitacoraData.Message = exi.Message;
                                 if (bitacoraData != null)
                                 {
+                                    bitacoraData.Message = exi.Message;
                                     BitacoraBal.Save(bitacoraData);
                                 }
                             }
@@ -1100,8 +1100,8 @@ namespace AuditaNET.Forms
 
                         #region Importar Comprobantes que no vienen en formato XML
                         // Invoices without XML are registered here from the portal columns. Any
-                        // error in this block is swallowed, so the rest of the list may be left
-                        // unprocessed without notice.
+                        // error in this block stops the rest of the list and is shown to the
+                        // user.
                         if (offlineComprobantes.Count > 0)
                         {
                             try
@@ -1128,11 +1128,11 @@ namespace AuditaNET.Forms
                                         invoiceData.uuid = Resultados.Rows[offlineRow]["UUID"].ToString();
                                         invoiceData.RFCEmisor = Resultados.Rows[offlineRow]["RFC Emisor"].ToString();
                                         invoiceData.RFCReceptor = Resultados.Rows[offlineRow]["RFC Receptor"].ToString();
-                                        invoiceData.RazonSocialEmisor = Resultados.Rows[offlineRow]["UUIRazón Social EmisorD"].ToString();
+                                        invoiceData.RazonSocialEmisor = Resultados.Rows[offlineRow]["Razón Social Emisor"].ToString();
                                         invoiceData.RazonSocialReceptor = Resultados.Rows[offlineRow]["Razón Social Receptor"].ToString();
                                         invoiceData.FechaFacturacion = Convert.ToDateTime(Resultados.Rows[offlineRow]["Fecha de Emisión"]);
                                         invoiceData.FechaTimbrado = Convert.ToDateTime(Resultados.Rows[offlineRow]["Fecha de Timbrado"]);
-                                        invoiceData.Total = Convert.ToDouble(Resultados.Rows[offlineRow]["Total"].ToString().Replace("$", "").Replace(",", "."));
+                                        invoiceData.Total = Convert.ToDouble(Resultados.Rows[offlineRow]["Total"].ToString().Replace("$", "").Replace(",", ""));
                                         invoiceData.TipoComprobante = Resultados.Rows[offlineRow]["Tipo Comprobante"].ToString().ToUpper();
                                         invoiceData.Cancelado = String.Equals(Resultados.Rows[offlineRow]["Estado"].ToString().ToUpper(), "CANCELADO") ? true : false;
 
@@ -1140,9 +1140,13 @@ namespace AuditaNET.Forms
                                     }
                                 }                          
                             }
-                            catch (Exception)
+                            catch (Exception exo)
                             {
-
+                                if (SplashScreenManager2.IsSplashFormVisible)
+                                {
+                                    SplashScreenManager2.CloseWaitForm();
+                                }
+                                MessageBox.Show(exo.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                             }
                         }
                         #endregion Importar Comprobantes que no vienen en formato XML
@@ -1164,20 +1168,22 @@ namespace AuditaNET.Forms
                     SetProgramMessage("");
                 }
 
+                if (ErroresSAT != null && ErroresSAT.Rows.Count > 0)
+                {
+                    MessageBox.Show(String.Format("No se han podido descargar {0} comprobantes.", ErroresSAT.Rows.Count), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                }
+
                 MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
             catch (Exception ex)
             {
-                // When the wait form was still visible, closing it is the only reaction and the
-                // error text is not shown.
+                // When the wait form was still visible, it is closed first, and the error text is
+                // shown in every case.
                 if (SplashScreenManager2.IsSplashFormVisible)
                 {
                     SplashScreenManager2.CloseWaitForm();
                 }
-                else
-                {
-                    MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                }
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
 
