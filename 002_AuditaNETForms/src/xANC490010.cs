@@ -385,14 +385,14 @@ namespace AuditaNET.Forms
                             gmaestra.uuid = row["UUID"].ToString();
                             gmaestra.RFCEmisor = row["RFC Emisor"].ToString();
                             gmaestra.RFCReceptor = row["RFC Receptor"].ToString();
-                            gmaestra.RazonSocialEmisor = row["UUIRazón Social EmisorD"].ToString();
+                            gmaestra.RazonSocialEmisor = row["Razón Social Emisor"].ToString();
                             gmaestra.RazonSocialReceptor = row["Razón Social Receptor"].ToString();
                             gmaestra.FechaFacturacion = Convert.ToDateTime(row["Fecha de Emisión"]);
                             gmaestra.FechaTimbrado = Convert.ToDateTime(row["Fecha de Timbrado"]);
-                            // The portal shows totals as currency text. "$" is removed and "," is
-                            // turned into "." before parsing. For example, "$1,234.50" becomes
-                            // "1.234.50".
-                            gmaestra.Total = Convert.ToDouble(row["Total"].ToString().Replace("$", "").Replace(",", "."));
+                            // The portal shows totals as currency text. "$" and the comma
+                            // thousands separators are removed before parsing. For example,
+                            // "$1,234.50" becomes "1234.50".
+                            gmaestra.Total = Convert.ToDouble(row["Total"].ToString().Replace("$", "").Replace(",", ""));
                             gmaestra.TipoComprobante = row["Tipo Comprobante"].ToString().ToUpper();
                             // Only the literal status "CANCELADO", in any letter case, sets the
                             // flag.
@@ -1073,11 +1073,11 @@ namespace AuditaNET.Forms
                                         gmaestra.uuid = dt1.Rows[index]["UUID"].ToString();
                                         gmaestra.RFCEmisor = dt1.Rows[index]["RFC Emisor"].ToString();
                                         gmaestra.RFCReceptor = dt1.Rows[index]["RFC Receptor"].ToString();
-                                        gmaestra.RazonSocialEmisor = dt1.Rows[index]["UUIRazón Social EmisorD"].ToString();
+                                        gmaestra.RazonSocialEmisor = dt1.Rows[index]["Razón Social Emisor"].ToString();
                                         gmaestra.RazonSocialReceptor = dt1.Rows[index]["Razón Social Receptor"].ToString();
                                         gmaestra.FechaFacturacion = Convert.ToDateTime(dt1.Rows[index]["Fecha de Emisión"]);
                                         gmaestra.FechaTimbrado = Convert.ToDateTime(dt1.Rows[index]["Fecha de Timbrado"]);
-                                        gmaestra.Total = Convert.ToDouble(dt1.Rows[index]["Total"].ToString().Replace("$", "").Replace(",", "."));
+                                        gmaestra.Total = Convert.ToDouble(dt1.Rows[index]["Total"].ToString().Replace("$", "").Replace(",", ""));
                                         gmaestra.TipoComprobante = dt1.Rows[index]["Tipo Comprobante"].ToString().ToUpper();
                                         gmaestra.Cancelado = string.Equals( dt1.Rows[index]["Estado"].ToString().ToUpper(), "CANCELADO") == true ? true : false;
                                         maestraBAL.Save(gmaestra);
