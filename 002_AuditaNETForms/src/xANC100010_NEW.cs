@@ -347,7 +347,7 @@ namespace AuditaNET.Forms
                             gMaestraInfo.uuid = row["UUID"].ToString();
                             gMaestraInfo.RFCEmisor = row["RFC Emisor"].ToString();
                             gMaestraInfo.RFCReceptor = row["RFC Receptor"].ToString();
-                            gMaestraInfo.RazonSocialEmisor = row["UUIRazón Social EmisorD"].ToString();
+                            gMaestraInfo.RazonSocialEmisor = row["Razón Social Emisor"].ToString();
                             gMaestraInfo.RazonSocialReceptor = row["Razón Social Receptor"].ToString();
                             gMaestraInfo.FechaFacturacion = Convert.ToDateTime(row["Fecha de Emisión"]);
                             gMaestraInfo.FechaTimbrado = Convert.ToDateTime(row["Fecha de Timbrado"]);
@@ -961,7 +961,7 @@ namespace AuditaNET.Forms
                                         gmaestraInfo.RazonSocialReceptor = dt.Rows[i]["Razón Social Receptor"].ToString();
                                         gmaestraInfo.FechaFacturacion = Convert.ToDateTime(dt.Rows[i]["Fecha de Emisión"]);
                                         gmaestraInfo.FechaTimbrado = Convert.ToDateTime(dt.Rows[i]["Fecha de Timbrado"]);
-                                        gmaestraInfo.Total = Convert.ToDouble(dt.Rows[i]["Total"].ToString().Replace("$", "").Replace(",", "."));
+                                        gmaestraInfo.Total = Convert.ToDouble(dt.Rows[i]["Total"].ToString().Replace("$", "").Replace(",", ""));
                                         gmaestraInfo.TipoComprobante = dt.Rows[i]["Tipo Comprobante"].ToString().ToUpper();
                                         gmaestraInfo.Cancelado = string.Equals(dt.Rows[i]["Estado"].ToString().ToUpper(), "CANCELADO") ? true : false;
                                         gmaestraBAL.Save(gmaestraInfo);
