@@ -1155,11 +1155,11 @@ namespace AuditaNET.Forms
                             cLS_gMaestraInfo.uuid = dr["UUID"].ToString();
                             cLS_gMaestraInfo.RFCEmisor = dr["RFC Emisor"].ToString();
                             cLS_gMaestraInfo.RFCReceptor = dr["RFC Receptor"].ToString() ;
-                            cLS_gMaestraInfo.RazonSocialEmisor = dr["UUIRazón Social EmisorD"].ToString();
+                            cLS_gMaestraInfo.RazonSocialEmisor = dr["Razón Social Emisor"].ToString();
                             cLS_gMaestraInfo.RazonSocialReceptor = dr["Razón Social Receptor"].ToString();
                             cLS_gMaestraInfo.FechaFacturacion = Convert.ToDateTime(dr["Fecha de Emisión"]);
                             cLS_gMaestraInfo.FechaTimbrado = Convert.ToDateTime(dr["Fecha de Timbrado"]);
-                            cLS_gMaestraInfo.Total = Convert.ToDouble(dr["Total"].ToString().Replace("$", "").Replace(",", "."));
+                            cLS_gMaestraInfo.Total = Convert.ToDouble(dr["Total"].ToString().Replace("$", "").Replace(",", ""));
                             cLS_gMaestraInfo.TipoComprobante = dr["Tipo Comprobante"].ToString().ToUpper(); 
                             cLS_gMaestraInfo.Cancelado = dr["Estado"].ToString().ToUpper().Equals("CANCELADO") ? true : false;
                             cLS_gMaestraSAT_BAL.Save(cLS_gMaestraInfo);
