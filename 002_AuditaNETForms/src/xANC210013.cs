@@ -1602,13 +1602,11 @@ namespace AuditaNET.Forms
                             factura.uuid = row["UUID"].ToString();
                             factura.RFCEmisor = row["RFC Emisor"].ToString();
                             factura.RFCReceptor = row["RFC Receptor"].ToString();
-                            factura.RazonSocialEmisor = row["UUIRazón Social EmisorD"].ToString();
+                            factura.RazonSocialEmisor = row["Razón Social Emisor"].ToString();
                             factura.RazonSocialReceptor = row["Razón Social Receptor"].ToString();
                             factura.FechaFacturacion = Convert.ToDateTime(row["Fecha de Emisión"]);
                             factura.FechaTimbrado = Convert.ToDateTime(row["Fecha de Timbrado"]);
-                            // Here "," becomes ".", while the other overload removes ",". The two
-                            // handle amounts such as "$1,234.50" differently.
-                            factura.Total = Convert.ToDouble((row["Total"].ToString()).Replace("$", "").Replace(",", "."));
+                            factura.Total = Convert.ToDouble((row["Total"].ToString()).Replace("$", "").Replace(",", ""));
                             factura.TipoComprobante = row["Tipo Comprobante"].ToString().ToUpper();
                             factura.Cancelado = (string.Equals(row["Estado"].ToString().ToUpper(), "CANCELADO")) ? true : false;
                             gMaestraSATBAL.Save(factura);
