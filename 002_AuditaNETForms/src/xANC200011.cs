@@ -672,7 +672,7 @@ namespace AuditaNET.Forms
                             gMaestra.RazonSocialReceptor = row["Razón Social Receptor"].ToString();
                             gMaestra.FechaFacturacion = Convert.ToDateTime(row["Fecha de Emisión"]);
                             gMaestra.FechaTimbrado = Convert.ToDateTime(row["Fecha de Timbrado"].ToString());
-                            gMaestra.Total = Convert.ToDouble(row["Total"].ToString().Replace("$", "").Replace(",", "."));
+                            gMaestra.Total = Convert.ToDouble(row["Total"].ToString().Replace("$", "").Replace(",", ""));
                             gMaestra.TipoComprobante = row["Tipo Comprobante"].ToString().ToUpper();
                             gMaestra.Cancelado = string.Equals(row["Estado"].ToString().ToUpper(), "CANCELADO") ? true : false;
 
