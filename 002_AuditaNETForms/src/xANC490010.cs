@@ -766,6 +766,7 @@ namespace AuditaNET.Forms
                 XMLSATHandler xMLSATHandler = new XMLSATHandler();
                 CLS_GeneralConfig_BAL configuRFC = new CLS_GeneralConfig_BAL();
                 DataTable dt1 = CLS_SATBot.FormatTable();
+                ErroresSAT = CLS_SATBot.FormatTable();
                 sATBot.getResultsDataTable(SATwebBrowser, dt1);
 
                 if (dt1.Rows.Count > 0)
@@ -784,12 +785,14 @@ namespace AuditaNET.Forms
                             }
                             catch (System.TimeoutException)
                             {
-                                // A timeout or any other failure skips that row silently. The
-                                // progress text is not advanced for skipped rows.
+                                // A timeout or any other failure is recorded in ErroresSAT and
+                                // skips that row. The progress text is not advanced for skipped rows.
+                                add2Table(dt1.Rows[i], ErroresSAT);
                                 continue;
                             }
                             catch (Exception)
                             {
+                                add2Table(dt1.Rows[i], ErroresSAT);
                                 continue;
                             }
                         }
@@ -1086,6 +1089,11 @@ namespace AuditaNET.Forms
                             }
                             catch (Exception ex)
                             {
+                                if (SplashScreenManager2.IsSplashFormVisible)
+                                {
+                                    SplashScreenManager2.CloseWaitForm();
+                                }
+                                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                             }
                         }
                     }
@@ -1103,20 +1111,22 @@ namespace AuditaNET.Forms
                 }
                 this.SetProgramMessage("");
 
+                if (ErroresSAT.Rows.Count > 0)
+                {
+                    MessageBox.Show(string.Format("No se han podido descargar {0} comprobantes.", ErroresSAT.Rows.Count), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
+                }
+
                 MessageBox.Show("Proceso Finalizado.");
             }
             catch (Exception ex)
             {
-                // An error that occurs while the wait form is showing only closes the form. The
-                // message is shown only when no wait form was visible.
+                // An error that occurs while the wait form is showing closes the form first. The
+                // message is shown in every case.
                 if (SplashScreenManager2.IsSplashFormVisible)
                 {
                     SplashScreenManager2.CloseWaitForm();
                 }
-                else
-                {
-                    MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                }
+                MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
 
