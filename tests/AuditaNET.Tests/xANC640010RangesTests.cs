@@ -1,0 +1,37 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Reflection;
+using Xunit;
+
+namespace AuditaNET.Tests
+{
+    /// <summary>The date ranges that the SAT web service window (xANC640010) asks for, built from its grid of daily counts.</summary>
+    public class xANC640010RangesTests
+    {
+        [Fact]
+        public void DayAfterAGap_CountsTowardsTheLimitOfItsNewRange()
+        {
+            List<DateTime[]> ranges = null;
+            AuditaNETTests.Within(60, () =>
+            {
+                var days = new DataTable();
+                days.Columns.Add("Fecha", typeof(DateTime));
+                days.Columns.Add("SATE", typeof(int));
+                days.Columns.Add("BDE", typeof(int));
+                foreach (int day in new[] { 1, 3, 4, 5 })
+                    days.Rows.Add(new DateTime(2023, 3, day), 3, DBNull.Value);
+                using (var window = new AuditaNET.Forms.SATWSProcess.xANC640010())
+                {
+                    var grid = (DevExpress.XtraGrid.GridControl)typeof(AuditaNET.Forms.SATWSProcess.xANC640010).GetField("ComprobantesgridControl", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(window);
+                    var limit = (DevExpress.XtraEditors.SpinEdit)typeof(AuditaNET.Forms.SATWSProcess.xANC640010).GetField("ComprobantesspinEdit", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(window);
+                    grid.DataSource = days;
+                    limit.Value = 5;
+                    ranges = (List<DateTime[]>)typeof(AuditaNET.Forms.SATWSProcess.xANC640010).GetMethod("GenerateRanges", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(window, new object[] { 0 });
+                }
+            });
+            // 3 on the 1st; the 3rd (3) and the 4th (3) reach the limit of 5; the 5th starts anew
+            Assert.Equal(new[] { "03-01..03-01", "03-03..03-04", "03-05..03-05" }, ranges.ConvertAll(r => r[0].ToString("MM-dd") + ".." + r[1].ToString("MM-dd")).ToArray());
+        }
+    }
+}
