@@ -750,6 +750,7 @@ namespace AuditaNET.Forms
                     FirstDate = new DateTime(Anio, Mes, 1);
                     LastDate = LastDay(FirstDate);
                     string FinalFileName = CreateNameAndSelectPathFile();
+                    if (string.IsNullOrEmpty(FinalFileName)) return;
                     
 
                     CallBack.RunMethod(new Thread(new ThreadStart(() => ExportToExcel(Mes, Anio, FirstDate, LastDate, FinalFileName))));
@@ -905,9 +906,9 @@ namespace AuditaNET.Forms
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "PROGRESS", StrValue = "Guardando Información en disco" });
 
-                // The workbook is always saved as Excel 97-2003 (.xls), whichever extension was
-                // chosen in the dialog.
-                workbook.SaveAs(FinalFileName, SpreadsheetGear.FileFormat.Excel8);
+                // The workbook is saved as Excel 97-2003 for .xls and as Open XML when the
+                // extension chosen in the dialog is .xlsx.
+                workbook.SaveAs(FinalFileName, string.Equals(Path.GetExtension(FinalFileName), ".xlsx", StringComparison.OrdinalIgnoreCase) ? SpreadsheetGear.FileFormat.OpenXMLWorkbook : SpreadsheetGear.FileFormat.Excel8);
                 workbook.Close();
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "FINISHED" });
                 
@@ -932,7 +933,14 @@ namespace AuditaNET.Forms
                 // ShowFileExport only asks to open the file when it exists. After a failed save or
                 // an empty month, no prompt appears.
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "HIDESPLASH" });
-                ShowFileExport(FinalFileName);
+                try
+                {
+                    ShowFileExport(FinalFileName);
+                }
+                catch (Exception Ex)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", Ex.Message) });
+                }
 
 
             }
