@@ -24,6 +24,7 @@ namespace AuditaNET.Forms.SATProcess
         public AuditaNET.Controls.ctrlProgress SATProgress;
         private DevExpress.XtraSplashScreen.SplashScreenManager splash;
         private int EmitidosCount, RecibidosCount, intentos;
+        private bool ErrorEnEnvio;
         private DateTime FechaIni, FechaFin;
         public bool IsServerZero { get; set; }
         public bool IsAuto { get; set; }
@@ -34,8 +35,8 @@ namespace AuditaNET.Forms.SATProcess
         public bool IsMetadato { get; set; }
 
         /// <summary>
-        /// This one table is shared by every file and every run of this form instance. Rows from
-        /// earlier loads stay in it.
+        /// This one table is shared by every file and every run of this form instance. Each
+        /// analysis starts it empty.
         /// </summary>
         private DataTable TablaTemporal = new DataTable();
 
@@ -110,7 +111,8 @@ namespace AuditaNET.Forms.SATProcess
                 string contenido = File.ReadAllText(path);
                 if (contenido.Contains("\r\n"))
                     File.WriteAllText(path, Regex.Replace(contenido, @"(?<!\r)\n", ""));
-                StreamReader sr = new StreamReader(path);
+                using (StreamReader sr = new StreamReader(path))
+                {
                 DataRow row;
                 string line;
                 string[] fields;
@@ -161,6 +163,7 @@ namespace AuditaNET.Forms.SATProcess
 
                 }
                 sr.Close();
+                }
 
                 return this.TablaTemporal;
             }
@@ -227,10 +230,16 @@ namespace AuditaNET.Forms.SATProcess
                 Directory.CreateDirectory(extractPath);
 
 
+                List<string> archivosTxt = new List<string>();
                 using (ZipFile zip = ZipFile.Read(pathZip))
                 {
                     // Files from an earlier download with the same names are overwritten.
                     zip.ExtractAll(extractPath, ExtractExistingFileAction.OverwriteSilently);
+                    foreach (ZipEntry entrada in zip)
+                    {
+                        if (!entrada.IsDirectory && entrada.FileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
+                            archivosTxt.Add(Path.Combine(extractPath, entrada.FileName));
+                    }
                     zip.Dispose();
                 }
 
@@ -238,9 +247,9 @@ namespace AuditaNET.Forms.SATProcess
 
 
 
-                // Every .txt file in that folder is loaded. Text files left over from earlier
-                // extractions in the same folder are included too.
-                foreach (var currFile in Directory.GetFiles(extractPath, "*.txt"))
+                // Every .txt file extracted from this zip is loaded.
+                this.TablaTemporal = new DataTable();
+                foreach (var currFile in archivosTxt)
                 {
                     if (this.TablaTemporal == null || this.TablaTemporal.Rows.Count <= 0)
                         this.TablaTemporal = objAnalisisMetadatos.FileToTable(currFile);
@@ -252,7 +261,7 @@ namespace AuditaNET.Forms.SATProcess
                 {
                     for (int jj = 0; jj < this.TablaTemporal.Rows.Count; jj++)
                     {
-                        if (this.TablaTemporal.Rows[jj][1].ToString() == "842C43E3-B875-4C73-B1E3-86A8721D758C")
+                        if (!this.IsAuto && !this.IsServerZero && this.TablaTemporal.Rows[jj][1].ToString() == "842C43E3-B875-4C73-B1E3-86A8721D758C")
                         {
                             MessageBox.Show("UUID:" + this.TablaTemporal.Rows[jj][1].ToString() + "    RfcEmisor:" + this.TablaTemporal.Rows[jj][2].ToString()
                                 + "     RfcReceptor:" + this.TablaTemporal.Rows[jj][4].ToString() + "     FechaEmision:" + this.TablaTemporal.Rows[jj][7].ToString()
@@ -286,6 +295,9 @@ namespace AuditaNET.Forms.SATProcess
 
                             foreach (CLS_SatCfdiDiarioInfo item in ListSatCfdiDiario)
                             {
+                                // Each pass handles only its own day.
+                                if (item.Fecha.Date != FechaInicialRankComparador)
+                                    continue;
 
                                 if (this.InvoicesCheckEdit.Checked)
                                 {
@@ -492,8 +504,10 @@ namespace AuditaNET.Forms.SATProcess
                     // the file stays in the same folder.
                     DescargaInfo.RutaZip = DescargaInfo.RutaZip.Replace(DescargaInfo.NombreZip, tempNombreZip);
                     DescargaInfo.NombreZip = tempNombreZip;
-                    // File.Move throws if a zip with the new name already exists. The exception
+                    // A zip left with the new name by an earlier run is replaced. Any exception
                     // comes back wrapped with the "renameZip" prefix.
+                    if (!string.Equals(oldName, DescargaInfo.RutaZip, StringComparison.OrdinalIgnoreCase) && File.Exists(DescargaInfo.RutaZip))
+                        File.Delete(DescargaInfo.RutaZip);
                     File.Move(oldName, DescargaInfo.RutaZip);
                 }
             }
@@ -532,11 +546,10 @@ namespace AuditaNET.Forms.SATProcess
                 bool exitoGeneral = true;
                 if (CLS_SATProcess.GeneralConfig == null)
                     exitoGeneral = false;
-                // This line reads Id after the null check without stopping, so a null config
-                // throws here. The catch below then closes the form.
-                if (CLS_SATProcess.GeneralConfig.Id <= 0)
+                // Id and the password are read only when a config was found.
+                else if (CLS_SATProcess.GeneralConfig.Id <= 0)
                     exitoGeneral = false;
-                if (string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT))
+                else if (string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT))
                     exitoGeneral = false;
 
                 if (!exitoGeneral)
@@ -595,6 +608,7 @@ namespace AuditaNET.Forms.SATProcess
 
             CLS_CompaniaBAL CompaniaBAL = new CLS_CompaniaBAL();
             CLS_CompaniaInfo CompaniaInfo = CompaniaBAL.GetCompaniaInfo();
+            this.ErrorEnEnvio = false;
             #region Emitidos
             if (this.InvoicesCheckEdit.Checked)
                 this.SendSATWS(CompaniaInfo.Rfc, null, CompaniaInfo);
@@ -609,7 +623,7 @@ namespace AuditaNET.Forms.SATProcess
                 this.SendSATWS(null, CompaniaInfo.Rfc, CompaniaInfo);
             }
             #endregion 
-            if (!this.IsAuto && !this.IsServerZero)
+            if (!this.IsAuto && !this.IsServerZero && !this.ErrorEnEnvio)
                 MessageBox.Show("Proceso finalizado correctamente.", "Finalizado", MessageBoxButtons.OK, MessageBoxIcon.Information);
             // The form closes after the run, whether or not it succeeded, because SendSATWS
             // handles its own errors.
@@ -651,8 +665,10 @@ namespace AuditaNET.Forms.SATProcess
             }
             catch (Exception exSend)
             {
-                // Errors are shown only when showMessages is set; otherwise they are swallowed and
-                // the run simply ends.
+                // Errors are shown only when showMessages is set. In every case the failure is
+                // recorded and the splash is closed.
+                this.ErrorEnEnvio = true;
+                this.CloseSplash();
                 if (this.showMessages)
                     MessageBox.Show(string.Format("startbarButtonItem_ItemClick: {0}", exSend.Message), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
