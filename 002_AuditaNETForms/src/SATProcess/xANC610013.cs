@@ -97,7 +97,7 @@ namespace AuditaNET.Forms.SATProcess
 
         private DataTable FileToTable(string path)
         {
-            StreamReader sr; DataRow row; string line; String[] strArray;
+            StreamReader sr = null; DataRow row; string line; String[] strArray;
             string linerror;
             try
             {
@@ -186,7 +186,7 @@ namespace AuditaNET.Forms.SATProcess
                         // Daily counting assumes the file is ordered by FechaEmision. Each time
                         // the date of field 6 changes, the count for the previous date is stored
                         // in fechaSolicitud and counting restarts at 1. If the file is not
-                        // ordered, the same date is added twice and Dictionary.Add throws.
+                        // ordered, the counts of a repeated date are added together.
                         if (fechaInicial.Date != Convert.ToDateTime(strArray[6].ToString()).Date)
                         {
                             if (j == 0)
@@ -197,9 +197,9 @@ namespace AuditaNET.Forms.SATProcess
                             else
                             {
                                 // fechaSolicitud is a field that is never cleared, so a date seen
-                                // in an earlier file, or in an earlier run, makes Add throw an
-                                // ArgumentException.
-                                fechaSolicitud.Add(new KeyValuePair<DateTime, int>(fechaInicial, j));
+                                // in an earlier file, or in an earlier run, adds to the stored
+                                // count.
+                                AddFechaSolicitud(fechaInicial, j);
                                 j = 1;
                                 fechaInicial = Convert.ToDateTime(strArray[6].ToString());
                             }
@@ -235,7 +235,7 @@ namespace AuditaNET.Forms.SATProcess
                 // date changes.
                 if (j != 0)
                 {
-                    fechaSolicitud.Add(new KeyValuePair<DateTime, int>(fechaInicial, j));
+                    AddFechaSolicitud(fechaInicial, j);
                 }
                 sr.Close();
 
@@ -245,10 +245,20 @@ namespace AuditaNET.Forms.SATProcess
             {
 
 
-                // Only the message is kept and the stack trace is lost. The StreamReader is not
-                // closed on this path, so the file stays locked until it is collected.
+                // Only the message is kept and the stack trace is lost. The StreamReader is
+                // closed on this path as well.
+                if (sr != null) sr.Dispose();
                 throw new Exception(string.Format("TextToRow: {0}", ex.Message));
             }
+        }
+
+        private void AddFechaSolicitud(DateTime fecha, int cantidad)
+        {
+            int previo;
+            if (fechaSolicitud.TryGetValue(fecha, out previo))
+                fechaSolicitud[fecha] = previo + cantidad;
+            else
+                fechaSolicitud.Add(fecha, cantidad);
         }
 
         public void saveLog(String Message, String type)
@@ -524,8 +534,8 @@ namespace AuditaNET.Forms.SATProcess
                 // earlier run does not leave stale rows in it.
                 CreateDataTableTemp(nameTable);
 
-                string FilterMetaDatos = "FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59") + "#";
-                DataRow[] rows = tablaTemporal.Select("FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59") + "#");
+                string FilterMetaDatos = "FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00", System.Globalization.CultureInfo.InvariantCulture) + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59", System.Globalization.CultureInfo.InvariantCulture) + "#";
+                DataRow[] rows = tablaTemporal.Select("FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00", System.Globalization.CultureInfo.InvariantCulture) + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59", System.Globalization.CultureInfo.InvariantCulture) + "#");
                 // CopyToDataTable throws InvalidOperationException when the filter finds no rows.
                 // The date format is MM/dd/yyyy inside #...#, which is the invariant date literal
                 // that DataTable expressions expect.
@@ -640,8 +650,8 @@ namespace AuditaNET.Forms.SATProcess
         {
             DataTable dtMetadatos = GetMetadatos(FilterDate);
 
-            string FilterMetaDatos = "FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59") + "#";
-            DataRow[] rows = tablaTemporal.Select("FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00") + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59") + "#");
+            string FilterMetaDatos = "FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00", System.Globalization.CultureInfo.InvariantCulture) + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59", System.Globalization.CultureInfo.InvariantCulture) + "#";
+            DataRow[] rows = tablaTemporal.Select("FechaEmision  >= #" + FilterDate.ToString("MM/dd/yyyy 00:00:00", System.Globalization.CultureInfo.InvariantCulture) + "# AND FechaEmision <= #" + FilterDate.ToString("MM/dd/yyyy 23:59:59", System.Globalization.CultureInfo.InvariantCulture) + "#");
             if (dtMetadatos.Rows.Count > 0)
             {
                 foreach (DataRow row in rows)
@@ -873,12 +883,11 @@ namespace AuditaNET.Forms.SATProcess
                 if (CLS_SATProcess.GeneralConfig == null)
                     valida2 = false;
 
-                // If GeneralConfig is null, this dereference throws. The catch below then closes
-                // the form without a message.
-                if (!(CLS_SATProcess.GeneralConfig.Id > 0))
+                // These checks apply only when GeneralConfig exists.
+                if (CLS_SATProcess.GeneralConfig != null && !(CLS_SATProcess.GeneralConfig.Id > 0))
                     valida2 = false;
 
-                if (string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT))
+                if (CLS_SATProcess.GeneralConfig != null && string.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT))
                     valida2 = false;
 
                 if (!valida2)
@@ -929,7 +938,7 @@ namespace AuditaNET.Forms.SATProcess
             try
             {
                 // When Ruta is already set, as in automatic mode, no dialog opens. If the dialog
-                // is cancelled, Ruta stays empty and the Replace call in SaveAnalysis throws.
+                // is cancelled, nothing is saved.
                 if (string.IsNullOrEmpty(Ruta))
                 {
                     using (OpenFileDialog openFileDialog = new OpenFileDialog())
@@ -944,6 +953,7 @@ namespace AuditaNET.Forms.SATProcess
                             Ruta = openFileDialog.FileName;
                             FileZipName = openFileDialog.SafeFileName;
                         }
+                        else return;
                     }
 
                 }
