@@ -78,7 +78,8 @@ namespace AuditaNET.Forms.SATWSProcess
                 string contenido = File.ReadAllText(path);
                 if (contenido.Contains("\r\n"))
                     File.WriteAllText(path, Regex.Replace(contenido, @"(?<!\r)\n", ""));
-                StreamReader readerArchivo = new StreamReader(path);
+                using (StreamReader readerArchivo = new StreamReader(path))
+                {
                 DataRow row;
                 string text = string.Empty;
                 string[] registro;
@@ -129,6 +130,7 @@ namespace AuditaNET.Forms.SATWSProcess
                 }
                 readerArchivo.Close();
                 return TablaTemporal;
+                }
             }
             catch (Exception ex) { throw new Exception(string.Format(@"TextToRow: {0}", ex.Message)); }
         }
@@ -451,8 +453,8 @@ namespace AuditaNET.Forms.SATWSProcess
                 {
                     // The name format and the "E"/"R" flag must stay identical to the one built in
                     // startbarButtonItem_ItemClick, or cached packages will never be found. For
-                    // company RFC X, 1 March 2024 and issued invoices the name is X_010324_E.zip.
-                    string newFileName = string.Format("{0}_{1}_{2}.zip", SolicitudInfo.RFCSolicitante, SolicitudInfo.FechaInicial.ToString("ddMMyy"), (InvoicesCheckEdit.Checked) ? "E" : "R");
+                    // company RFC X, 1 to 5 March 2024 and issued invoices the name is X_010324_050324_E.zip.
+                    string newFileName = string.Format("{0}_{1}_{2}_{3}.zip", SolicitudInfo.RFCSolicitante, SolicitudInfo.FechaInicial.ToString("ddMMyy"), SolicitudInfo.FechaFinal.ToString("ddMMyy"), (InvoicesCheckEdit.Checked) ? "E" : "R");
 
                     string oldPath = DescargaInfo.RutaZip;
                     DescargaInfo.RutaZip = DescargaInfo.RutaZip.Replace(DescargaInfo.NombreZip, newFileName);
@@ -530,14 +532,13 @@ namespace AuditaNET.Forms.SATWSProcess
                 CLS_CompaniaBAL clsCompaniaBAL = new CLS_CompaniaBAL();
                 CLS_CompaniaInfo iCompaniaInfo = clsCompaniaBAL.GetCompaniaInfo();
                 string iMetadataFile = string.Format(@"{0}{1}", Environment.CurrentDirectory, @"\Importacion xml\DescargasZip\Metadatos\");
-                string fileFiltro1 = @"{0}_{1}_{2}.zip";
+                string fileFiltro1 = @"{0}_{1}_{2}_{3}.zip";
                 string rfc = iCompaniaInfo.Rfc;
-                string filename = string.Format(fileFiltro1, rfc, InitialDateEdit.DateTime.ToString("ddMMyy"), (InvoicesCheckEdit.Checked) ? "E" : "R");
+                string filename = string.Format(fileFiltro1, rfc, InitialDateEdit.DateTime.ToString("ddMMyy"), FinalDateEdit.DateTime.ToString("ddMMyy"), (InvoicesCheckEdit.Checked) ? "E" : "R");
 
                 Directory.CreateDirectory(iMetadataFile);
-                // A package already downloaded for the same RFC, start date and E/R flag is reused
-                // and the web service is skipped. The final date is not part of the name, so a
-                // different end date on the same start date reuses the old package.
+                // A package already downloaded for the same RFC, start date, final date and E/R
+                // flag is reused and the web service is skipped.
                 string[] pathZIP = Directory.GetFiles(iMetadataFile, filename, SearchOption.AllDirectories);
                 if (pathZIP != null && pathZIP.Length > 0)
                 {
