@@ -95,7 +95,8 @@ namespace AuditaNET.Forms.SATProcess
                 string contenido = File.ReadAllText(path);
                 if (contenido.Contains("\r\n"))
                     File.WriteAllText(path, Regex.Replace(contenido, @"(?<!\r)\n", ""));
-                StreamReader objReader = new StreamReader(path);
+                using (StreamReader objReader = new StreamReader(path))
+                {
                 DataRow newRow;
                 string strLine;
 
@@ -208,6 +209,7 @@ namespace AuditaNET.Forms.SATProcess
 
                 objReader.Close();
                 return TablaTemporal;
+                }
             }
             catch (Exception oEx)
             {
@@ -233,16 +235,23 @@ namespace AuditaNET.Forms.SATProcess
 
                 Directory.CreateDirectory(pathSource);
 
+                List<string> archivosTxt = new List<string>();
                 using (ZipFile zip = Ionic.Zip.ZipFile.Read(pathZip))
                 {
                     // Existing files of an earlier run are overwritten without prompting.
                     zip.ExtractAll(pathSource, ExtractExistingFileAction.OverwriteSilently);
+                    foreach (ZipEntry entrada in zip)
+                    {
+                        if (!entrada.IsDirectory && entrada.FileName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase))
+                            archivosTxt.Add(Path.Combine(pathSource, entrada.FileName));
+                    }
                     zip.Dispose();
                 }
 
                 CLS_AnalisisMetadatos solicitudBussines = new CLS_AnalisisMetadatos("");
 
-                foreach (string varFileName in System.IO.Directory.GetFiles(pathSource, "*.txt"))
+                TablaTemporal = new DataTable();
+                foreach (string varFileName in archivosTxt)
                 {
                     // The first file's table replaces the form's table and later files are merged
                     // into it. Parsing here uses CLS_AnalisisMetadatos, not this form's
@@ -538,8 +547,8 @@ namespace AuditaNET.Forms.SATProcess
         /// <summary>
         /// Renames the zip to RFC_ddMMyy_E.zip or RFC_ddMMyy_R.zip, using the request start date
         /// and the Emitidos checkbox. The path in DescargaInfo is updated before the move, so a
-        /// failed move leaves it pointing at a file that does not exist. File.Move throws if the
-        /// target name already exists.
+        /// failed move leaves it pointing at a file that does not exist. A zip left with the
+        /// target name by an earlier run is replaced.
         /// </summary>
         private void renameZip(ref CLS_DescargaInfo DescargaInfo, CLS_SolicitudInfo SolicitudInfo)
         {
@@ -553,6 +562,8 @@ namespace AuditaNET.Forms.SATProcess
                     string pathZip = DescargaInfo.RutaZip;
                     DescargaInfo.RutaZip = DescargaInfo.RutaZip.Replace(DescargaInfo.NombreZip, newName);
                     DescargaInfo.NombreZip = newName;
+                    if (!string.Equals(pathZip, DescargaInfo.RutaZip, StringComparison.OrdinalIgnoreCase) && System.IO.File.Exists(DescargaInfo.RutaZip))
+                        System.IO.File.Delete(DescargaInfo.RutaZip);
                     System.IO.File.Move(pathZip, DescargaInfo.RutaZip);
                 }
             }
@@ -594,10 +605,9 @@ namespace AuditaNET.Forms.SATProcess
                 LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig = generalConfigBal.GetGeneralConfigInfo();
                 result = true;
                 if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig == null) result = false;
-                // If GeneralConfig is null, this line throws, and the catch closes the form
-                // without any message.
-                if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.Id <= 0) result = false;
-                if (string.IsNullOrEmpty(LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.ContrasenaSAT)) result = false;
+                // Id and the password are read only when a config was found.
+                else if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.Id <= 0) result = false;
+                else if (string.IsNullOrEmpty(LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.ContrasenaSAT)) result = false;
 
                 if (!result)
                 {
