@@ -300,9 +300,9 @@ namespace AuditaNET.Forms.SATProcess
             try
             {
                 if (SatBrowserHide.Document == null) return;
-                // Landing on one of these login addresses means the portal session has ended. The
-                // exception sends the process to SearchFailed, and the finally block then reports
-                // the error and shows the results.
+                // Landing on one of these login addresses means the portal session has ended. While
+                // the search runs, the exception sends the process to SearchFailed, and the finally
+                // block then reports the error and shows the results.
                 if (SatBrowserHide.Url.ToString().Contains("https://cfdiau.sat.gob.mx/nidp/lofc.jsp") ||
                     SatBrowserHide.Url.ToString().Contains("https://cfdiau.sat.gob.mx/nidp/wsfed/ep?id=SATUPCFDiCon"))
                     //La sesión con el SAT ha expirado
@@ -332,7 +332,7 @@ namespace AuditaNET.Forms.SATProcess
             }
             catch (Exception ex)
             {
-
+                if (CLS_SATProcess.CurrentStep == CLS_SATProcess.SATStep.OnlyRefresh) return;
                 CLS_SATProcess.CurrentStep = CLS_SATProcess.SATStep.SearchFailed;
                 CLS_SATProcess.CurrentSettings.Comments = ex.Message;
 
