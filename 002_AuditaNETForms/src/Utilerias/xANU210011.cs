@@ -251,8 +251,9 @@ namespace AuditaNET.Forms.Utilerias
                 // The controls stay disabled until the callback raises FINISHED or HIDELOADING.
                 this.RibbonControl.Enabled = false;
                 this.layoutControl1.Enabled = false;
-                // The timer runs until FINISHED stops it. Its counters live on the form and are
-                // never reset here, so a second run keeps adding to the earlier time.
+                // The timer runs until FINISHED stops it. Its counters are reset here, so each run
+                // counts from zero.
+                SecondCounter = 0; MinuteCounter = 0; HourCounter = 0;
                 this.Progresstimer.Start();
 
                 DataTable dt = (DataTable)this.ProductsGridControl.DataSource;
