@@ -100,6 +100,7 @@ namespace AuditaNET.Forms.SATProcess
                     xANC100012 frm = new xANC100012();
                     frm.ShowDialog();
                     if (!string.IsNullOrEmpty(frm.ErrorMessage)) MessageBox.Show(frm.ErrorMessage);
+                    frm.Dispose();
                     if (frm.WebBrowserSAT == null) { Close(); return; }
                 }
                 else
