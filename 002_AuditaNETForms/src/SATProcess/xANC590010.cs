@@ -106,6 +106,7 @@ namespace AuditaNET.Forms.SATProcess
                 f.ShowDialog();
                 if (!String.IsNullOrEmpty(f.ErrorMessage))
                     MessageBox.Show(f.ErrorMessage);
+                f.Dispose();
                 // en el login se puede llamar al close porque lo llamo desde este mismo form
                 if (f.WebBrowserSAT == null)
                 {
