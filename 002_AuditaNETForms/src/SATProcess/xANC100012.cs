@@ -220,6 +220,7 @@ namespace AuditaNET.Forms.SATProcess
             // The temporary .cer and .key files are deleted on every close path, whether it ends
             // in success, error or timeout.
             WaitTimer.Stop();
+            sleep.Stop();
             DeleteCerKey();
         }
         #endregion
