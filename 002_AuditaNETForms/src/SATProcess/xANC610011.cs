@@ -605,7 +605,6 @@ namespace AuditaNET.Forms.SATProcess
                 LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig = generalConfigBal.GetGeneralConfigInfo();
                 result = true;
                 if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig == null) result = false;
-                // Id and the password are read only when a config was found.
                 else if (LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.Id <= 0) result = false;
                 else if (string.IsNullOrEmpty(LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.SATProcess.CLS_SATProcess.GeneralConfig.ContrasenaSAT)) result = false;
 
