@@ -510,12 +510,11 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
 
                                         MessageToSplash("Enviando solicitud", "Esperando respuesta del SAT");
                                         var re = CLS_SATWSProcess.SendRequestWSSAT(ref SATWSSolicitudInfo, AuditaNET.Requester.TipoDescargaMasivaTerceros.Metadata);
-                                        // A non-empty result from the send means it failed. The
-                                        // same window is retried with the end shifted one more
-                                        // second.
+                                        // A non-empty result from the send means it failed, and
+                                        // the submit ends with that error.
                                         if (!String.IsNullOrEmpty(re)) {
                                             incremento++;
-                                            continue;
+                                            throw new Exception(re);
                                         }
 
                                         string myAnswer = "Proceso Finalizado";
@@ -663,11 +662,11 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                                         var re = CLS_SATWSProcess.SendRequestWSSAT(ref SATWSSolicitudInfo, AuditaNET.Requester.TipoDescargaMasivaTerceros.CFDI);
                                         if (!String.IsNullOrEmpty(re)) {
                                             incremento++;
-                                            // The failed send also rolls AddAlDia back, so the
-                                            // window is retried rather than skipped.
+                                            // The failed send also rolls AddAlDia back and ends
+                                            // the submit with that error.
                                             if (AddAlDia > 0)
                                                 AddAlDia -= ParticionPor;
-                                            continue;
+                                            throw new Exception(re);
                                         }
 
                                         string myAnswer = "Proceso Finalizado";
