@@ -218,13 +218,12 @@ namespace AuditaNET.Forms.SATWSProcess
                     return;
 
                 System.Diagnostics.Process proc = new System.Diagnostics.Process();
-                proc.StartInfo.FileName = "cmd.exe";
-                // cmd /C runs the executable from the startup folder in a hidden window. The
-                // arguments are the user login, the password, the extension and two fixed 1
-                // values, separated by spaces, so none of them may contain spaces.
-                string Arguments = string.Format(@"/C ""{0}\{1}"" {2} {3} {4} {5} {6}",
-                    System.Windows.Forms.Application.StartupPath,
-                    "AuditaNET.exe", gUsuario.Login, gUsuario.Password, Extension, 1, 1);
+                proc.StartInfo.FileName = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "AuditaNET.exe");
+                // The executable from the startup folder runs in a hidden window. The arguments
+                // are the user login and the password, quoted, the extension and two fixed 1
+                // values, separated by spaces.
+                string Arguments = string.Format(@"""{0}"" ""{1}"" {2} {3} {4}",
+                    gUsuario.Login, gUsuario.Password, Extension, 1, 1);
 
                 proc.StartInfo.Arguments = Arguments;
                 proc.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
