@@ -226,9 +226,8 @@ namespace AuditaNET.Forms.SATWSProcess
                 {
                     // Ejecutamos la ventana con los detalles
                     System.Diagnostics.Process process = new System.Diagnostics.Process();
-                    process.StartInfo.FileName = "cmd.exe";
-                    var args = string.Format("/C \"{0}\\{1}\" {2} {3} {4} {5} {6} {7}",
-                        System.Windows.Forms.Application.StartupPath, "AuditaNET.exe",
+                    process.StartInfo.FileName = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "AuditaNET.exe");
+                    var args = string.Format("\"{0}\" \"{1}\" {2} {3} {4} {5}",
                         LORVAVEX.EVRERA.GLOBAL.gUsuario.Login, LORVAVEX.EVRERA.GLOBAL.gUsuario.Password,
                         codForm, 1, 1, this.BusquedaCancelado);
 
