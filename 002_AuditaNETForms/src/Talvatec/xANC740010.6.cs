@@ -71,6 +71,7 @@ namespace AuditaNET.Forms.Talvatec
 
                     if (flagAux)
                     {
+                        workbook?.Dispose();
                         workbook = new XLWorkbook();
 
                         FinalFileName = FinalFileNamebase;
@@ -215,6 +216,7 @@ namespace AuditaNET.Forms.Talvatec
                     {
                         CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "PROGRESS2", StrValue = "Guardando información en disco" });
                         workbook.SaveAs(FinalFileName);
+                        workbook.Dispose();
                         workbook = null;
                         flagAux = true;
                     }
