@@ -228,7 +228,6 @@ namespace AuditaNET.Forms.Talvatec
                     if (i == fecha_final)
                     {
                         MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                        FinalFileName = null;
                     }
                 }
 
@@ -243,11 +242,18 @@ namespace AuditaNET.Forms.Talvatec
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
-                    VerifySelectProject(Proyecto);
+                    try
+                    {
+                        VerifySelectProject(Proyecto);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = $"ExportToExcel: {ex.Message}" });
+                    }
                 }
 
                 // Only single exports show the result; multi-run callers handle that themselves.
-                // FinalFileName is null here after the final date or an empty result.
+                // FinalFileName is null here after an empty result.
                 if (!isMulti)
                     ShowFileExport(FinalFileName);
             }
@@ -421,7 +427,6 @@ namespace AuditaNET.Forms.Talvatec
                 if (isthelast || !isMulti)
                 {
                     MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                    FinalFileName = null;
                 }
             }
             catch (Exception ex)
@@ -434,7 +439,14 @@ namespace AuditaNET.Forms.Talvatec
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
-                    VerifySelectProject(Proyecto);
+                    try
+                    {
+                        VerifySelectProject(Proyecto);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = $"ExportToExcel: {ex.Message}" });
+                    }
                 }
 
                 if (!isMulti)
@@ -549,7 +561,6 @@ namespace AuditaNET.Forms.Talvatec
                 if (isthelast || !isMulti)
                 {
                     MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                    FinalFileName = null;
                 }
             }
             catch (Exception ex)
@@ -562,7 +573,14 @@ namespace AuditaNET.Forms.Talvatec
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
-                    VerifySelectProject(Proyecto);
+                    try
+                    {
+                        VerifySelectProject(Proyecto);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = $"ExportToExcel: {ex.Message}" });
+                    }
                 }
 
                 if (!isMulti)
