@@ -224,12 +224,10 @@ namespace AuditaNET.Forms
                     dtRecibosNomina = new DataTable();
 
                     // When the last day of the range is reached, the user is told that the process
-                    // finished, and FinalFileName is cleared, so ShowFileExport receives null in
-                    // single-run mode.
+                    // finished.
                     if (fecha_inicial == fecha_final)
                     {
                         System.Windows.Forms.MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                        FinalFileName = null;
                     }
 
                 }
@@ -249,7 +247,14 @@ namespace AuditaNET.Forms
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
-                    VerifySelectProject(currentProject);
+                    try
+                    {
+                        VerifySelectProject(currentProject);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                    }
                 }
                 if (!isMulti)
                     ShowFileExport(FinalFileName);
@@ -412,7 +417,6 @@ namespace AuditaNET.Forms
                 if (isthelast || !isMulti)
                 {
                     System.Windows.Forms.MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                    FinalFileName = null;
                 }
             }
             catch (Exception ex)
@@ -425,7 +429,14 @@ namespace AuditaNET.Forms
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
-                    VerifySelectProject(currentProject);
+                    try
+                    {
+                        VerifySelectProject(currentProject);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                    }
                 }
 
                 if (!isMulti)
@@ -531,7 +542,6 @@ namespace AuditaNET.Forms
                 if (isthelast || !isMulti)
                 {
                     System.Windows.Forms.MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                    FinalFileName = null;
                 }
             }
             catch (Exception ex)
@@ -544,7 +554,14 @@ namespace AuditaNET.Forms
                 {
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
-                    VerifySelectProject(currentProject);
+                    try
+                    {
+                        VerifySelectProject(currentProject);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                    }
                 }
 
                 if (!isMulti)
