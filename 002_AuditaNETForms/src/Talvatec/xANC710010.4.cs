@@ -522,7 +522,7 @@ namespace AuditaNET.Forms.Talvatec
                                     if (oFileAttachPdfAux != null && oFileAttachPdfAux.Id > 0)
                                     {
                                         CLS_FileAccess.WriteFile(fileSave, oFileAttachPdfAux.FileData);
-                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio),
+                                        CLS_BitacoraBAL.PushBitacora("Descargas de PDF", string.Format("{0}-{1}.PDF", gMaestraInfo.Serie, gMaestraInfo.Folio),
                                                                     string.Empty, 0, "Descarga OK", gMaestraInfo.TipoComprobante, string.Empty);
                                     }
                                 }
