@@ -252,12 +252,26 @@ namespace AuditaNET.Forms.Talvatec
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
 
-                    VerifySelectProject(projectCode);
+                    try
+                    {
+                        VerifySelectProject(projectCode);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                    }
                 }
 
                 // The export result is shown only for a single call, never for each pass of a
                 // multi-call run.
-                if (!isMulti) ShowFileExport(FinalFileName);
+                try
+                {
+                    if (!isMulti) ShowFileExport(FinalFileName);
+                }
+                catch (Exception ex)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                }
             }
         }
 
@@ -460,10 +474,24 @@ namespace AuditaNET.Forms.Talvatec
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
 
-                    VerifySelectProject(proyectCode);
+                    try
+                    {
+                        VerifySelectProject(proyectCode);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                    }
                 }
 
-                if (!isMulti) ShowFileExport(FinalFileName);
+                try
+                {
+                    if (!isMulti) ShowFileExport(FinalFileName);
+                }
+                catch (Exception ex)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                }
             }
         }
 
@@ -675,10 +703,24 @@ namespace AuditaNET.Forms.Talvatec
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
 
-                    VerifySelectProject(proyectCode);
+                    try
+                    {
+                        VerifySelectProject(proyectCode);
+                    }
+                    catch (Exception ex)
+                    {
+                        CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                    }
                 }
 
-                if (!isMulti) ShowFileExport(FinalFileName);
+                try
+                {
+                    if (!isMulti) ShowFileExport(FinalFileName);
+                }
+                catch (Exception ex)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                }
             }
         }
     }
