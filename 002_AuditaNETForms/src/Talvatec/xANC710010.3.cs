@@ -150,8 +150,15 @@ namespace AuditaNET.Forms.Talvatec
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "FINISHED" });
                     CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
                 }
-                if (!isMulti && TotalArchivosExportXLByUUid == 1)
-                    ShowFileExport(FinalFileName);
+                try
+                {
+                    if (!isMulti && TotalArchivosExportXLByUUid == 1)
+                        ShowFileExport(FinalFileName);
+                }
+                catch (Exception ex)
+                {
+                    CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = string.Format("ExportToExcel: {0}", ex.Message) });
+                }
             }
         }
 
