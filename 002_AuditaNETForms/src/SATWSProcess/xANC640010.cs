@@ -36,10 +36,10 @@ namespace AuditaNET.Forms.SATWSProcess
 
                 DataTable dtAuxfs = new DataTable();
                 dtAuxfs.Columns.Add("Fecha", typeof(DateTime));
-                dtAuxfs.Columns.Add("SATE", typeof(Int16));
-                dtAuxfs.Columns.Add("BDE", typeof(Int16));
-                dtAuxfs.Columns.Add("SATR", typeof(Int16));
-                dtAuxfs.Columns.Add("BDR", typeof(Int16));
+                dtAuxfs.Columns.Add("SATE", typeof(Int32));
+                dtAuxfs.Columns.Add("BDE", typeof(Int32));
+                dtAuxfs.Columns.Add("SATR", typeof(Int32));
+                dtAuxfs.Columns.Add("BDR", typeof(Int32));
                 dtAuxfs.Columns.Add("Estado", typeof(string));
 
                 while (_start <= _end)
@@ -270,7 +270,7 @@ order by fecha"
                         // never force a range to close by themselves.
                         if (!string.IsNullOrEmpty(row[columnName_SAT].ToString()))
                         {
-                            cantidadMes += Convert.ToInt16(row[columnName_SAT]);
+                            cantidadMes += Convert.ToInt32(row[columnName_SAT]);
                         }
 
                         // A gap of more than one day between mismatched dates closes the current
@@ -282,7 +282,7 @@ order by fecha"
                             EndDate = previousDay;
                             lFechas.Add(new DateTime[] { InitialDate, EndDate });
                             InitialDate = dateAux;
-                            cantidadMes = string.IsNullOrEmpty(row[columnName_SAT].ToString()) ? 0 : Convert.ToInt16(row[columnName_SAT]);
+                            cantidadMes = string.IsNullOrEmpty(row[columnName_SAT].ToString()) ? 0 : Convert.ToInt32(row[columnName_SAT]);
                         }
                         else if (cantidadMes >= daysByWS)
                         {
