@@ -372,6 +372,8 @@ namespace AuditaNET.Forms.SATWSProcess
                             }
                         }
 
+                        frmLogin.Dispose();
+
                         if (!isLogged && attemptLogin == 3)
                         {
                             throw new Exception("No se pudo iniciar sesión en SAT");
@@ -421,8 +423,8 @@ namespace AuditaNET.Forms.SATWSProcess
         }
 
         /// <summary>
-        /// Disposes the manager but keeps the field, so a later MessageToSplash call reuses the
-        /// disposed instance.
+        /// Disposes the manager and clears the field, so a later MessageToSplash call creates a
+        /// new one.
         /// </summary>
         void CloseSplash()
         {
@@ -430,6 +432,7 @@ namespace AuditaNET.Forms.SATWSProcess
             {
                 if (splash.IsSplashFormVisible) { splash.CloseWaitForm(); }
                 splash.Dispose();
+                splash = null;
             }
         }
         #endregion
