@@ -1,5 +1,5 @@
 // Stand-in for the SpreadsheetGear workbook, written from this project's callers: the sheets live in
-// memory and are saved and opened through ClosedXML.
+// memory and are saved (as xlsx, whatever the file name's extension) and opened through ClosedXML.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -49,7 +49,8 @@ namespace SpreadsheetGear
                     foreach (var column in sheet.AutoFitColumns)
                         target.Column(column).AdjustToContents();
                 }
-                book.SaveAs(fileName);
+                using (var stream = System.IO.File.Create(fileName))
+                    book.SaveAs(stream);
             }
         }
 
