@@ -228,12 +228,10 @@ namespace AuditaNET.Forms.Talvatec
 
                     dtRecibosNomina = new DataTable();
 
-                    // After the last day, the completion message is shown and FinalFileName is
-                    // cleared, so the finally block passes null to ShowFileExport.
+                    // After the last day, the completion message is shown.
                     if (fecha == fecha_final)
                     {
                         MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                        FinalFileName = null;
                     }
 
                 }
@@ -458,7 +456,6 @@ namespace AuditaNET.Forms.Talvatec
                     if (fecha == fecha_final)
                     {
                         MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                        FinalFileName = null;
                     }
 
                 }
@@ -687,7 +684,6 @@ namespace AuditaNET.Forms.Talvatec
                     if (fecha == fecha_final && (isthelast || !isMulti))
                     {
                         MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
-                        FinalFileName = null;
                     }
 
                 }
