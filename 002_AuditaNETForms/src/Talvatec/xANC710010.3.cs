@@ -552,7 +552,7 @@ namespace AuditaNET.Forms.Talvatec
             }
             catch (Exception ex)
             {
-                CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", MssgGral = ex.Message });
+                CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "ERROR", StrValue = ex.Message });
             }
             finally
             {
