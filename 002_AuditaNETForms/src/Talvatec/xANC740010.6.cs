@@ -201,10 +201,9 @@ namespace AuditaNET.Forms.Talvatec
                         FinalFileName = null;
                     }
 
-                    // When the day produced no sheet, a fresh workbook is opened at month end or
-                    // at the final date; on other empty days the current workbook and file name
-                    // are kept for the next day.
-                    if (contadorHojas == 0 && (i.Day == Ultimo_dia.Day || i == fecha_final))
+                    // When the day produced no sheet, a fresh workbook is opened for the next day,
+                    // so a later day with data gets its own file name.
+                    if (contadorHojas == 0)
                     {
                         flagAux = true;
                     }
