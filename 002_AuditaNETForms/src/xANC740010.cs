@@ -206,9 +206,8 @@ namespace AuditaNET.Forms
                     }
 
                     // When the current day is empty and no sheet has been added, a new workbook is
-                    // requested on the last day of the month or on the final day of the range; on
-                    // other empty days the open workbook is reused for the next day.
-                    if (contadorHojas == 0 && (fecha_inicial.Day == dtTempfechaFinal.Day || fecha_inicial == fecha_final))
+                    // requested for the next day, so a later day with data gets its own file name.
+                    if (contadorHojas == 0)
                     {
                         newFile = true;
                     }
