@@ -633,7 +633,7 @@ namespace AuditaNET.Forms.Paper
         }
 
         /// <summary>
-        /// Reads every sheet of a workbook into a DataSet. The first row read becomes the column
+        /// Reads every sheet of a workbook into a DataSet. The first row of each sheet becomes the column
         /// names, and each later row is loaded by cell position as text. For cells that contain a
         /// formula, the cached result is used.
         /// </summary>
