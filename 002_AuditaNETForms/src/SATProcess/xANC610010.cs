@@ -35,8 +35,7 @@ namespace AuditaNET.Forms.SATProcess
         public bool IsMetadato { get; set; }
 
         /// <summary>
-        /// This one table is shared by every file and every run of this form instance. Each
-        /// analysis starts it empty.
+        /// This one table is shared by every file of an analysis. Each analysis starts it empty.
         /// </summary>
         private DataTable TablaTemporal = new DataTable();
 
@@ -162,7 +161,6 @@ namespace AuditaNET.Forms.SATProcess
                     }
 
                 }
-                sr.Close();
                 }
 
                 return this.TablaTemporal;
