@@ -207,7 +207,6 @@ namespace AuditaNET.Forms.SATProcess
                     fechaSolicitud.Add(new KeyValuePair<DateTime, int>(fechaInicial, aux));
                 }
 
-                objReader.Close();
                 return TablaTemporal;
                 }
             }
