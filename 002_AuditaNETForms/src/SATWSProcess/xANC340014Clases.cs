@@ -382,7 +382,6 @@ namespace AuditaNET.Forms.SATWSProcess
                                     var msg_send = AuditaNET.Classes.CLS_SATWSProcess.SendRequestWSSAT(ref _solicitudInfo, AuditaNET.Requester.TipoDescargaMasivaTerceros.Metadata);
                                     if (!String.IsNullOrEmpty(msg_send))
                                     {
-                                        incremental++;
                                         throw new Exception(msg_send);
                                     }
                                     else
@@ -523,9 +522,6 @@ namespace AuditaNET.Forms.SATWSProcess
                                         var msg_send = AuditaNET.Classes.CLS_SATWSProcess.SendRequestWSSAT(ref _solicitudInfo, AuditaNET.Requester.TipoDescargaMasivaTerceros.CFDI);
                                         if (!String.IsNullOrEmpty(msg_send))
                                         {
-                                            incremental++;
-                                            if (incrementalPadre > 0)
-                                                incrementalPadre = incrementalPadre - segundos;
                                             throw new Exception(msg_send);
                                         }
                                         else
