@@ -513,7 +513,6 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                                         // A non-empty result from the send means it failed, and
                                         // the submit ends with that error.
                                         if (!String.IsNullOrEmpty(re)) {
-                                            incremento++;
                                             throw new Exception(re);
                                         }
 
@@ -661,11 +660,7 @@ namespace AuditaNET.Forms.Talvatec.SATWSProcess {
                                         MessageToSplash("Enviando solicitud", "Esperando respuesta del SAT");
                                         var re = CLS_SATWSProcess.SendRequestWSSAT(ref SATWSSolicitudInfo, AuditaNET.Requester.TipoDescargaMasivaTerceros.CFDI);
                                         if (!String.IsNullOrEmpty(re)) {
-                                            incremento++;
-                                            // The failed send also rolls AddAlDia back and ends
-                                            // the submit with that error.
-                                            if (AddAlDia > 0)
-                                                AddAlDia -= ParticionPor;
+                                            // A failed send ends the submit with that error.
                                             throw new Exception(re);
                                         }
 
