@@ -128,7 +128,6 @@ namespace AuditaNET.Forms.SATWSProcess
                         
                     }
                 }
-                readerArchivo.Close();
                 return TablaTemporal;
                 }
             }
