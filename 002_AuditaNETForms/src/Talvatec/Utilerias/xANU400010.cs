@@ -479,7 +479,6 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo { StepCustom = "HIDESPLASH" });
                 System.Windows.Forms.MessageBox.Show("Proceso Finalizado.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
-                FinalFileName = null;
             }
             catch (Exception ex)
             {
