@@ -760,18 +760,18 @@ namespace AuditaNET.Forms.Utilerias
                     }
                     finally
                     {
-                    // Both reports are disposed and the QR key is deleted whether or not the
-                    // export succeeded.
-                    rptDocDosVersiones.Close();
-                    rptDocDosVersiones.Dispose();
-                    rptDocDosVersiones = null;
-                    if (rptDocCuatroVersiones != null)
-                    {
-                    rptDocCuatroVersiones.Close();
-                    rptDocCuatroVersiones.Dispose();
-                    rptDocCuatroVersiones = null;
-                    }
-                    new CLS_QRCodeBAL().DeleteQRCode(99, gMaestraInfo.ID);
+                        // Both reports are disposed and the QR key is deleted whether or not the
+                        // export succeeded.
+                        rptDocDosVersiones.Close();
+                        rptDocDosVersiones.Dispose();
+                        rptDocDosVersiones = null;
+                        if (rptDocCuatroVersiones != null)
+                        {
+                            rptDocCuatroVersiones.Close();
+                            rptDocCuatroVersiones.Dispose();
+                            rptDocCuatroVersiones = null;
+                        }
+                        new CLS_QRCodeBAL().DeleteQRCode(99, gMaestraInfo.ID);
                     }
                 }
             }
