@@ -194,10 +194,10 @@ namespace AuditaNET.Forms.Utilerias
         {
             using (Process proc = new Process())
             {
-            proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "AuditaNET.exe");
-            string sArgs = string.Format("{0} {1} {2} {3} {4} ", QuoteArgument(gUsuario.Login), QuoteArgument(gUsuario.Password), "VERXML2", QuoteArgument(Project), QuoteArgument(UUID));
-            proc.StartInfo.Arguments = sArgs;
-            proc.Start();
+                proc.StartInfo.FileName = Path.Combine(Application.StartupPath, "AuditaNET.exe");
+                string sArgs = string.Format("{0} {1} {2} {3} {4} ", QuoteArgument(gUsuario.Login), QuoteArgument(gUsuario.Password), "VERXML2", QuoteArgument(Project), QuoteArgument(UUID));
+                proc.StartInfo.Arguments = sArgs;
+                proc.Start();
             }
         }
         /// <summary>
