@@ -351,9 +351,10 @@ namespace AuditaNET.Forms
                             gMaestraInfo.RazonSocialReceptor = row["Razón Social Receptor"].ToString();
                             gMaestraInfo.FechaFacturacion = Convert.ToDateTime(row["Fecha de Emisión"]);
                             gMaestraInfo.FechaTimbrado = Convert.ToDateTime(row["Fecha de Timbrado"]);
-                            // Strips "$" and turns commas into dots before parsing, e.g. "$150,75"
-                            // becomes "150.75". The parse still follows the current culture.
-                            gMaestraInfo.Total = Convert.ToDouble(row["Total"].ToString().Replace("$","").Replace(",","."));
+                            // Strips "$" and the comma thousands separators before parsing, e.g.
+                            // "$1,150.75" becomes "1150.75". The parse still follows the current
+                            // culture.
+                            gMaestraInfo.Total = Convert.ToDouble(row["Total"].ToString().Replace("$","").Replace(",",""));
                             gMaestraInfo.TipoComprobante = row["Tipo Comprobante"].ToString().ToUpper();
                             // The state comparison is case-insensitive because both sides are
                             // upper-cased.
