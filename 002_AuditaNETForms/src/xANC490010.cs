@@ -1050,7 +1050,7 @@ namespace AuditaNET.Forms
                                 }
                             }
                         }
-                        // Failures while registering rows without files are ignored, so the final
+                        // Failures while registering rows without files are shown, and the final
                         // message still appears.
                         if (errorsList.Count > 0)
                         {
