@@ -690,9 +690,6 @@ namespace AuditaNET.Forms.Paper
                                 int i = 0;
                                 foreach (IXLCell cell in row.Cells(primeraColumna, primeraColumna + dt.Columns.Count - 1))
                                 {
-                                    if (File.Exists(rutaArchivotemp))
-                                    { File.Delete(rutaArchivotemp); }
-
                                     if (cell.HasFormula)
                                     {
                                         dt.Rows[dt.Rows.Count - 1][i] = cell.CachedValue;

@@ -528,9 +528,6 @@ namespace AuditaNET.Forms.Paper
                         DatasetToImport.Tables.Add(Tabla);
                     }
 
-                    //Eliminar archivo Temporal
-                    if (File.Exists(FileTemp))
-                        File.Delete(FileTemp);
                     return DatasetToImport;
                 }
             }
