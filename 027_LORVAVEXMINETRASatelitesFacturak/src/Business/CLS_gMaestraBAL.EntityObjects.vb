@@ -96,10 +96,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Overridable Function GetEntityObjects() As List(Of CLS_gMaestraInfo)
         Try
-            Dim _auxbject As List(Of Entity.CLS_gMaestraInfo)
-            _auxbject = dd.GetEntityObjects()
-
-            Return _auxbject
+            Return dd.GetEntityObjects()
         Catch ex As Exception
             ' Callers get a plain Exception with only the original message, so the original
             ' exception type is not kept.
@@ -109,10 +106,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetEntityObjectsByUUID(UUID As String) As CLS_gMaestraInfo
         Try
-            Dim _auxbject As Entity.CLS_gMaestraInfo
-            _auxbject = dd.GetEntityObjectsByUUID(UUID)
-
-            Return _auxbject
+            Return dd.GetEntityObjectsByUUID(UUID)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -120,10 +114,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetEntityObjectsByUUID(UUID As String, conn As String) As CLS_gMaestraInfo
         Try
-            Dim _auxbject As Entity.CLS_gMaestraInfo
-            _auxbject = dd.GetEntityObjectsByUUID(UUID, conn)
-
-            Return _auxbject
+            Return dd.GetEntityObjectsByUUID(UUID, conn)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -135,10 +126,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetEntityObjectsByUUID(UUID As String, FieldName As CLS_gMaestraInfo.FieldNames) As CLS_gMaestraInfo
         Try
-            Dim _auxbject As Entity.CLS_gMaestraInfo
-            _auxbject = gMaestraDAL.GetEntityObjectsByUUID(UUID, FieldName)
-
-            Return _auxbject
+            Return gMaestraDAL.GetEntityObjectsByUUID(UUID, FieldName)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -146,9 +134,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetComprobanteId(UUID As String) As Integer
         Try
-            Dim _auxbject As Integer
-            _auxbject = gMaestraDAL.GetComprobanteId(UUID)
-            Return _auxbject
+            Return gMaestraDAL.GetComprobanteId(UUID)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -160,10 +146,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetEntityObjectsbyMesAñoDt(Mes As String, Anio As Integer) As DataTable
         Try
-            Dim _auxbject As System.Data.DataTable
-            _auxbject = dd.GetEntityObjectsbyMesAñoDt(Mes, Anio)
-
-            Return _auxbject
+            Return dd.GetEntityObjectsbyMesAñoDt(Mes, Anio)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -171,10 +154,7 @@ Partial Public Class CLS_gMaestraBAL
 
     Public Function GetEntityObjectsbyMesAñoDt(Mes As String, Anio As Integer, FieldName As CLS_gMaestraInfo.FieldNames) As DataTable
         Try
-            Dim _auxbject As System.Data.DataTable
-            _auxbject = gMaestraDAL.GetEntityObjectsbyMesAñoDt(Mes, Anio, FieldName)
-
-            Return _auxbject
+            Return gMaestraDAL.GetEntityObjectsbyMesAñoDt(Mes, Anio, FieldName)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
