@@ -236,7 +236,7 @@ Namespace Business
         ''' </summary>
         Public Function GetNominaBookDataSet3_3(ByVal FileName As String, ByVal Comprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante, ByVal UUID As String) As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
             Try
-                Dim bookDataset As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(BookName, p.a(917047189), Nothing, Me.c)
+                Dim bookDataset As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(BookName, p.a(917047189), Nothing, Me.bookConnectionString)
                 Dim nomina As CFDLib.Entities.NominaEntity = CreateNominaObject3_3(FileName)
                 Dim deduccionRow As System.Data.DataRow, percepcionRow As System.Data.DataRow
 

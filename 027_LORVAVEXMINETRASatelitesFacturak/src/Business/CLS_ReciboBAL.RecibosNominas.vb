@@ -11,8 +11,7 @@ Partial Public Class CLS_ReciboBAL
     ''' </summary>
     Public Function GetRecibosNominas(Anio As Integer, Mes As String, Optional GetCancelled As Boolean = True) As DataTable
         Try
-            Dim dt As DataTable = db.GetRecibosNominas(Anio, Mes, GetCancelled)
-            Return dt
+            Return db.GetRecibosNominas(Anio, Mes, GetCancelled)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
@@ -23,8 +22,7 @@ Partial Public Class CLS_ReciboBAL
     ''' </summary>
     Public Function GetRecibosNominasByFechaPago(Anio As Integer, Mes As Integer, Optional GetCancelled As Boolean = True) As DataTable
         Try
-            Dim dt As DataTable = db.GetRecibosNominasByFechaPago(Anio, Mes, GetCancelled)
-            Return dt
+            Return db.GetRecibosNominasByFechaPago(Anio, Mes, GetCancelled)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
@@ -36,8 +34,7 @@ Partial Public Class CLS_ReciboBAL
     ''' </summary>
     Public Function GetRecibosNominasByNumEmpleadoAndRFC(Anio As Integer, NumEmpleado As String, RFC As String, Optional GetCancelled As Boolean = True, Optional Mes As String = "") As DataTable
         Try
-            Dim dt As DataTable = db.GetRecibosNominasByNumEmpleadoAndRFC(Anio, NumEmpleado, RFC, GetCancelled, Mes)
-            Return dt
+            Return db.GetRecibosNominasByNumEmpleadoAndRFC(Anio, NumEmpleado, RFC, GetCancelled, Mes)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
@@ -45,8 +42,7 @@ Partial Public Class CLS_ReciboBAL
 
     Public Function GetRecibosNominasSAT(Anio As Integer, Mes As String, Optional GetCancelled As Boolean = True) As DataTable
         Try
-            Dim dt As DataTable = db.GetRecibosNominasSAT(Anio, Mes, GetCancelled)
-            Return dt
+            Return db.GetRecibosNominasSAT(Anio, Mes, GetCancelled)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
@@ -54,8 +50,7 @@ Partial Public Class CLS_ReciboBAL
 
     Public Function GetRecibosNominasSATByFechaPago(Anio As Integer, Mes As Integer, Optional GetCancelled As Boolean = True) As DataTable
         Try
-            Dim dt As DataTable = db.GetRecibosNominasSATByFechaPago(Anio, Mes, GetCancelled)
-            Return dt
+            Return db.GetRecibosNominasSATByFechaPago(Anio, Mes, GetCancelled)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
@@ -66,8 +61,7 @@ Partial Public Class CLS_ReciboBAL
     ''' </summary>
     Public Function GetXMLgMaestra(UUIDs As DataTable) As DataTable
         Try
-            Dim dt As DataTable = db.GetXMLgMaestra(UUIDs)
-            Return dt
+            Return db.GetXMLgMaestra(UUIDs)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
@@ -75,8 +69,7 @@ Partial Public Class CLS_ReciboBAL
 
     Public Function GetXMLgMaestraForKiosko(UUIDs As DataTable) As DataTable
         Try
-            Dim dt As DataTable = db.GetXMLgMaestraForKiosko(UUIDs)
-            Return dt
+            Return db.GetXMLgMaestraForKiosko(UUIDs)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
@@ -84,18 +77,17 @@ Partial Public Class CLS_ReciboBAL
 
     Public Function GetXMLgMaestraSAT(UUIDs As DataTable) As DataTable
         Try
-            Dim dt As DataTable = db.GetXMLgMaestraSAT(UUIDs)
-            Return dt
+            Return db.GetXMLgMaestraSAT(UUIDs)
         Catch ex As Exception
             Throw New Exception(String.Format("Error Recuperando Datos: {0}", ex.Message))
         End Try
     End Function
 
     ''' <summary>
-    ''' Returns True when user_procedures has at least one object whose name equals a in upper case.
+    ''' Returns True when user_procedures has at least one object whose name equals procedureName in upper case.
     ''' Any error is rethrown with only its message.
     ''' </summary>
-    Private Function ps(a As String) As Boolean
+    Private Function ProcedureExists(procedureName As String) As Boolean
         Try
             Dim sql As New System.Text.StringBuilder
             sql.AppendLine("SELECT ")
@@ -103,10 +95,10 @@ Partial Public Class CLS_ReciboBAL
             sql.AppendLine("FROM ")
             sql.AppendLine("    user_procedures ")
             sql.AppendLine("WHERE ")
-            sql.AppendLine("    object_name = UPPER('" & a & "') ")
+            sql.AppendLine("    object_name = UPPER('" & procedureName & "') ")
 
             ' The query yields COUNT(*)>0, so CBool receives a single true or false value.
-            Return CBool(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar(sql.ToString, c))
+            Return CBool(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar(sql.ToString, bookConnectionString))
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
@@ -119,9 +111,9 @@ Partial Public Class CLS_ReciboBAL
 
         Dim sqlFinal As New System.Text.StringBuilder
 
-        ' ps compares against the upper-cased name, so this mixed-case name still finds the
+        ' ProcedureExists compares against the upper-cased name, so this mixed-case name still finds the
         ' GETXMLGMAESTRA created below.
-        If ps("getXMLgMaestra") Then
+        If ProcedureExists("getXMLgMaestra") Then
             sqlFinal.AppendLine("DROP FUNCTION getXMLgMaestra;")
         Else
             sqlFinal.AppendLine("")

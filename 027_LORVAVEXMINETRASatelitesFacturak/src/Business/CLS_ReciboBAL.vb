@@ -21,11 +21,11 @@ Namespace Business
         Public Const m_Version As String = "4.1.5.8"
         Public Const m_BookName As String = "gRecibos"
 
-        Private cz As Object = New CLS_ReciboInfo.FieldNames
+        Private _fieldNames As Object = New CLS_ReciboInfo.FieldNames
         Private db As New Data.CLS_ReciboDAL
 
 #Region "Default elements and functionality."
-        Private c As String
+        Private bookConnectionString As String
         Private SqlTransaction As CLS_SqlCommandWithTransaction
 
         ''' <summary>
@@ -51,12 +51,12 @@ Namespace Business
         End Property
 
         ''' <summary>
-        ''' c is the connection string handed to every CLS_BookDataset built here. It is set only
+        ''' bookConnectionString is the connection string handed to every CLS_BookDataset built here. It is set only
         ''' when the system connection string is non-empty, and stays Nothing otherwise. Setting
-        ''' ConnectionString below changes db only, never c.
+        ''' ConnectionString below changes db only, never bookConnectionString.
         ''' </summary>
         Public Sub New()
-            If Not String.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString) Then c = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+            If Not String.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString) Then bookConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
         End Sub
 
         ''' <summary>
@@ -64,7 +64,7 @@ Namespace Business
         ''' </summary>
         Public Overridable ReadOnly Property FieldName() As CLS_ReciboInfo.FieldNames
             Get
-                Return CType(cz, CLS_ReciboInfo.FieldNames)
+                Return CType(_fieldNames, CLS_ReciboInfo.FieldNames)
             End Get
         End Property
 
@@ -94,7 +94,7 @@ Namespace Business
         ''' </summary>
         Public Function GetNominaBookDataSet(ByVal FileName As String, ByVal Comprobante As cfdv3_2.Comprobante, ByVal UUID As String) As CLS_BookDataset
             Try
-                Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, c)
+                Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, bookConnectionString)
                 Dim rowHeader As DataRow, rowDetalle2 As DataRow
                 'Creamos el objeto de nomina con el xml actual, a fin de leer sus fields
                 Dim CurrentNominaObj As CFDLib.Entities.NominaEntity = ObtenerNominaDeXml(FileName)
@@ -212,7 +212,7 @@ Namespace Business
                 For Each CurrentNominaObj As CFDLib.Entities.NominaEntity In CurrentNominaObjList
                     ' A new dataset is created for each complement so that rows from the previous
                     ' complement are not carried over.
-                    Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, c)
+                    Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, bookConnectionString)
                     Dim rowHeader As DataRow, rowDetalle2 As DataRow
                     'DEDUCCIONES
                     If CurrentNominaObj.DeduccionesEntity IsNot Nothing Then
@@ -305,7 +305,7 @@ Namespace Business
         ''' </summary>
         Public Function GetNominaBookDataSet2_2(ByVal FileName As String, ByVal Comprobante As cfdv2_2.Comprobante, ByVal UUID As String) As CLS_BookDataset
             Try
-                Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, c)
+                Dim NominaBookDataSet As CLS_BookDataset = New CLS_BookDataset(BookName, [Resource]._917047189, Nothing, bookConnectionString)
                 Dim rowHeader As DataRow, rowDetalle2 As DataRow
                 'Creamos el objeto de nomina con el xml actual, a fin de leer sus fields
                 Dim CurrentNominaObj As CFDLib.Entities.NominaEntity = ObtenerNominaDeXml(FileName)
