@@ -78,8 +78,7 @@ Partial Public Class CLS_IoXMLBAL
     ''' </summary>
     Private Function CalcularImpuestoPorDescontarV32(ByVal Comprobante As cfdv3_2.Comprobante) As Decimal
 
-        Dim dblDescuentoCabecera As Double = Convert.ToDouble(Comprobante.descuento)
-        Return dblDescuentoCabecera
+        Return Convert.ToDouble(Comprobante.descuento)
     End Function
 
     ''' <summary>
@@ -381,30 +380,30 @@ Partial Public Class CLS_IoXMLBAL
                                 Dim discComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CStr(discRow("XmlFilePath")))
                                 If discComprobante.Impuestos.Traslados.Count > 0 Then
                                     Dim ListgTras As List(Of CLS_gTrasladosInfo) = ImpuestosTrasladosComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.3")
-                                    For Each obj As CLS_gTrasladosInfo In ListgTras
-                                        TrasladosBAL.Save(obj, ConnectionString)
+                                    For Each gTraslado As CLS_gTrasladosInfo In ListgTras
+                                        TrasladosBAL.Save(gTraslado, ConnectionString)
                                     Next
                                 End If
 
                                 If discComprobante.Impuestos.Retenciones.Count > 0 Then
                                     Dim ListgRet As List(Of CLS_gRetencionesInfo) = ImpuestosRetencionesComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.3")
-                                    For Each obj2 As CLS_gRetencionesInfo In ListgRet
-                                        RetencionesBAL.Save(obj2, ConnectionString)
+                                    For Each gRetencion As CLS_gRetencionesInfo In ListgRet
+                                        RetencionesBAL.Save(gRetencion, ConnectionString)
                                     Next
                                 End If
                             Else
                                 Dim discComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(CStr(discRow("XmlFilePath")))
                                 If discComprobante.Impuestos.Traslados.Count > 0 Then
                                     Dim ListgTras As List(Of CLS_gTrasladosInfo) = ImpuestosTrasladosComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.2")
-                                    For Each obj As CLS_gTrasladosInfo In ListgTras
-                                        TrasladosBAL.Save(obj, ConnectionString)
+                                    For Each gTraslado As CLS_gTrasladosInfo In ListgTras
+                                        TrasladosBAL.Save(gTraslado, ConnectionString)
                                     Next
                                 End If
 
                                 If discComprobante.Impuestos.Retenciones.Count > 0 Then
                                     Dim ListgRet As List(Of CLS_gRetencionesInfo) = ImpuestosRetencionesComprobante(CStr(discRow("XmlFilePath")), GuardataObject.ID, "3.2")
-                                    For Each obj2 As CLS_gRetencionesInfo In ListgRet
-                                        RetencionesBAL.Save(obj2, ConnectionString)
+                                    For Each gRetencion As CLS_gRetencionesInfo In ListgRet
+                                        RetencionesBAL.Save(gRetencion, ConnectionString)
                                     Next
                                 End If
                             End If

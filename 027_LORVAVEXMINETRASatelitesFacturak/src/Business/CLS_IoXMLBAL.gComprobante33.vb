@@ -105,54 +105,52 @@ Partial Public Class CLS_IoXMLBAL
                     ' -- Recorremos los conceptos del comprobante
                     For Each drConceptoRow As DataRow In xmlDataSet.Tables("Concepto").Rows
                         Dim gComprobanteDetalle As New CLS_gComprobanteDetalleInfo()
-                        Dim flag As Boolean
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("noIdentificacion")
-                        ' flag.ToString() gives "True" or "False", which converts back to a
-                        ' Boolean, so each block runs only when the column exists.
-                        If flag.ToString() Then
+                        Dim hasColumn As Boolean
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("noIdentificacion")
+                        If hasColumn Then
                             gComprobanteDetalle.NoIdentificacion = drConceptoRow("noIdentificacion").ToString()
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("cantidad")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("cantidad")
+                        If hasColumn Then
                             ' When the column exists but this row lacks the attribute, the value
                             ' is DBNull, ToString gives an empty string and Double.Parse throws. The
                             ' same holds for importe and valorUnitario.
                             gComprobanteDetalle.Cantidad = Double.Parse(drConceptoRow("cantidad").ToString(), CultureInfo.InvariantCulture)
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("descripcion")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("descripcion")
+                        If hasColumn Then
                             gComprobanteDetalle.Descripcion = drConceptoRow("descripcion").ToString()
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("importe")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("importe")
+                        If hasColumn Then
                             gComprobanteDetalle.Importe = Double.Parse(drConceptoRow("importe").ToString(), CultureInfo.InvariantCulture)
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("unidad")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("unidad")
+                        If hasColumn Then
                             gComprobanteDetalle.Unidad = drConceptoRow("unidad").ToString()
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("valorUnitario")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("valorUnitario")
+                        If hasColumn Then
                             gComprobanteDetalle.valorUnitario = Double.Parse(drConceptoRow("valorUnitario").ToString(), CultureInfo.InvariantCulture)
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("ClaveProdServ")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("ClaveProdServ")
+                        If hasColumn Then
                             gComprobanteDetalle.ClaveProdServ = drConceptoRow("ClaveProdServ").ToString()
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("ClaveUnidad")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("ClaveUnidad")
+                        If hasColumn Then
                             gComprobanteDetalle.ClaveUnidad = drConceptoRow("ClaveUnidad").ToString()
                         End If
 
-                        flag = xmlDataSet.Tables("Concepto").Columns.Contains("Descuento")
-                        If flag.ToString() Then
+                        hasColumn = xmlDataSet.Tables("Concepto").Columns.Contains("Descuento")
+                        If hasColumn Then
                             ' A missing or empty discount becomes 0. Otherwise the attribute text
                             ' is assigned unchanged.
                             gComprobanteDetalle.DescuentoC = IIf(drConceptoRow("Descuento").ToString() = String.Empty, 0, drConceptoRow("Descuento").ToString())
