@@ -387,7 +387,7 @@ Namespace Business
         Dim filePath As String = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName)
         If sqlInfo.ActualizarPorChk AndAlso System.IO.File.Exists(filePath) Then
             Dim fileAttachBal As CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
-            Dim array As Byte() = System.IO.File.ReadAllBytes(filePath)
+            Dim fileBytes As Byte() = System.IO.File.ReadAllBytes(filePath)
 
             fileAttachBal = New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
             ' The attachment is looked up by program section and report Id. An existing one is
@@ -400,7 +400,7 @@ Namespace Business
             End If
             fileAttachInfo.AttachDate = Now
             fileAttachInfo.FileName = fileName
-            fileAttachInfo.FileData = array
+            fileAttachInfo.FileData = fileBytes
 
             fileAttachBal.Save(fileAttachInfo)
         End If
