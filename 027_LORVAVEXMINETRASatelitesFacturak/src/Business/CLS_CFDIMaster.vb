@@ -801,17 +801,17 @@ Public Class CLS_CFDIMaster
                     Dim rowExists = dt.Select(String.Format(p.a(917067883), ItemName, BusinessLayer.CLS_Publicadora.Identifier, nvoId))
                     If rowExists.Count <= 0 Then
                         'inserta la operación en ribbon
-                        Dim dt2 As DataTable = rbconf.GetOptionMenu
+                        Dim menuOptions As DataTable = rbconf.GetOptionMenu
                         rbconfInfo = New CLS_RibbonConfigurationInfo
                         ' GetValue(0) throws when no menu option has this name. This method has no
                         ' handler, so the exception reaches the caller's.
-                        Dim drMenu As DataRow = dt2.Select(String.Format(p.a(917067820), ItemName)).GetValue(0)
+                        Dim drMenu As DataRow = menuOptions.Select(String.Format(p.a(917067820), ItemName)).GetValue(0)
                         ' The first column of the option row is its id and the second is its
                         ' description.
                         Dim nvoMenuId As Integer = drMenu.Item(0)
                         Dim nvaDesc As String = drMenu.Item(1)
                         rbconfInfo.Descripcion = nvaDesc
-                        rbconfInfo.ItemType = 2
+                        rbconfInfo.ItemType = CLS_RibbonConfigurationInfo.TipoElemento.Elemento
                         rbconfInfo.MenuOptionId = nvoMenuId
                         rbconfInfo.Order = 0
                         rbconfInfo.ParentId = nvoId
