@@ -249,7 +249,7 @@ Partial Public Class CLS_AdditionalComponentsBAL
                 End If
 
                 'Se crea la vista con los datos asociados y con las coordenadas para la aplicación
-                Dim fieldsToShow As String() = CType({"Eliminado", "Nombre", "RFC", "eCorreo", "eDireccion", "eTelefono"}, String())
+                Dim fieldsToShow As String() = {"Eliminado", "Nombre", "RFC", "eCorreo", "eDireccion", "eTelefono"}
                 Dim fieldName As String
 
                 For Each fieldCoordenates In view.Fields

@@ -538,7 +538,7 @@ Namespace Business
                     ' settings are. Providers that have no case here, including ePlanning and
                     ' FacturacionModerna, reach Case Else and throw.
                     If Timbrar AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
-                        With CType(New CFDLib.CFD33, CFDLib.CFD33)
+                        With New CFDLib.CFD33
                             Select Case gGeneralConfig.PSECFDI
                                 Case CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.Edicom
                                     ResultadoCFDI = .CertifyInvoiceWithEdicom(ComprobanteFiscal, ResultadoCFDI, ConfiguracionCFDI, gGeneralConfig.UserName, gGeneralConfig.Password, gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, PROCNASA.GLOBAL.CONFIG.LicenseCode, PROCNASA.GLOBAL.CONFIG.ProjectCode)

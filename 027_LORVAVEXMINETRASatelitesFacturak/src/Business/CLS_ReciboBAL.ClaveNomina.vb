@@ -31,9 +31,9 @@ Namespace Business
 
             ' Series and folio are joined without a separator, e.g. serie "A" and folio "123" give
             ' "A123".
-            dtrow(FieldName.Series_Folios) = CStr(xmlData.serie) + CStr(xmlData.folio)
-            dtrow(FieldName.Folio) = CStr(xmlData.folio)
-            dtrow(FieldName.Serie) = CStr(xmlData.serie)
+            dtrow(FieldName.Series_Folios) = xmlData.serie + xmlData.folio
+            dtrow(FieldName.Folio) = xmlData.folio
+            dtrow(FieldName.Serie) = xmlData.serie
             dtrow(FieldName.Sucursal) = 1
             dtrow(FieldName.Moneda) = xmlData.Moneda
             ' An exchange rate equal to Nothing (empty text, or zero for a number) is stored as
@@ -205,9 +205,9 @@ Namespace Business
                 dtrow(FieldName.SubPorcentajeTiempo) = DBNull.Value
             End If
 
-            dtrow(FieldName.Series_Folios) = CStr(xmlData.serie) & CStr(xmlData.folio)
-            dtrow(FieldName.Folio) = CStr(xmlData.folio)
-            dtrow(FieldName.Serie) = CStr(xmlData.serie)
+            dtrow(FieldName.Series_Folios) = xmlData.serie & xmlData.folio
+            dtrow(FieldName.Folio) = xmlData.folio
+            dtrow(FieldName.Serie) = xmlData.serie
             dtrow(FieldName.Sucursal) = 1
             dtrow(FieldName.Moneda) = xmlData.Moneda
             dtrow(FieldName.TipodeCambio) = IIf(xmlData.TipoCambio = Nothing, DBNull.Value, xmlData.TipoCambio)
