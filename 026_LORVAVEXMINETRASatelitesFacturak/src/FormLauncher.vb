@@ -327,7 +327,7 @@ Partial Module FormLauncher
 
             ' The selected date is read back after the dialog closes, whichever way the user
             ' closed it.
-            dt_LastClosed = CType(frm.SelectedDate, Date)
+            dt_LastClosed = frm.SelectedDate
 
         End Using
 
