@@ -23,9 +23,9 @@ Public Class MainForm
     End Sub
 
     Private Sub ButtonInsertsCSD_Click(sender As Object, e As EventArgs) Handles ButtonInsertsCSD.Click
-        Dim f4 As New SecondForm
+        Dim dialog As New SecondForm
         ' This form waits until the second one closes.
-        f4.ShowDialog()
+        dialog.ShowDialog()
     End Sub
 
     Private Sub btnSolicitarFolios_Click(sender As Object, e As EventArgs) Handles btnSolicitarFolios.Click
