@@ -1,7 +1,7 @@
 Imports System.Data.OleDb
 Imports MinetraBlock = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
 Imports MinetraBlockInfo = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
-Imports MinetraBlockInfo2 = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Imports eBookEntityObjects = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
 
 Namespace Business
@@ -155,9 +155,9 @@ Partial Public Class CLS_AdditionalComponentsBAL
         ''' <summary>
         ''' An existing subset is returned as stored, with none of the settings below reapplied.
         ''' </summary>
-        Public Function GetOrCreateDefaultSubset() As MinetraBlockInfo2.InternalBooks.CLS_SubsetInfo
+        Public Function GetOrCreateDefaultSubset() As eBookEntityObjects.InternalBooks.CLS_SubsetInfo
             Dim subsetBAL As New CLS_SubSet() With {.ConnectionString = Me.ConnectionString}
-            Dim created As MinetraBlockInfo2.InternalBooks.CLS_SubsetInfo = subsetBAL.GetSubSetConfiguration(SubsetCode)
+            Dim created As eBookEntityObjects.InternalBooks.CLS_SubsetInfo = subsetBAL.GetSubSetConfiguration(SubsetCode)
 
             If Not created Is Nothing Then
                 Return created
@@ -165,7 +165,7 @@ Partial Public Class CLS_AdditionalComponentsBAL
                 ' A subset is created only when the book for Me.Table has an Id above zero.
                 ' Otherwise the result is Nothing.
                 If (New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book() With {.ConnectionString = Me.ConnectionString}).GetId(Me.Table) > 0 Then
-                    created = New MinetraBlockInfo2.InternalBooks.CLS_SubsetInfo()
+                    created = New eBookEntityObjects.InternalBooks.CLS_SubsetInfo()
                     created.AllowEdit = True
                     created.AllowDelete = True
                     created.Code = SubsetCode
@@ -176,7 +176,7 @@ Partial Public Class CLS_AdditionalComponentsBAL
                     ' source.
                     created.SourceId = GetOrCreateeProductTrabajador_GuardataView()
                     created.AllowEditOnGrid = True
-                    created.SourceType = MinetraBlockInfo2.InternalBooks.CLS_SubsetInfo.eSubSetSourceType.View
+                    created.SourceType = eBookEntityObjects.InternalBooks.CLS_SubsetInfo.eSubSetSourceType.View
                     created.Title = "Trabajadores"
                     created.Id = subsetBAL.Save(created)
                     Return created
