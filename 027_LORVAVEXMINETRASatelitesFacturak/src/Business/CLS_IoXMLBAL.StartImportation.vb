@@ -112,26 +112,26 @@ Partial Public Class CLS_IoXMLBAL
             gXMLXdoc.LoadXml(CStr(GuardataObject.XML))
 
             Dim addendabal As CLS_AddendaBAL = New CLS_AddendaBAL()
-            Dim nodommcode As XmlNode = addendabal.GetAddendaNode(gXMLXdoc.InnerXml)
-            Dim nodesddd As XmlNode = Nothing
-            Dim readr3 As XmlNodeReader
+            Dim addendaNode As XmlNode = addendabal.GetAddendaNode(gXMLXdoc.InnerXml)
+            Dim addenda As XmlNode = Nothing
+            Dim documentReader As XmlNodeReader
             ' The addenda is removed from its parent before the XML is read into a DataSet, so its
             ' elements do not become inferred tables. Reading then starts at that parent node.
-            If nodommcode IsNot Nothing Then
-                nodesddd = nodommcode
-                Dim padre As XmlNode = nodesddd.ParentNode
+            If addendaNode IsNot Nothing Then
+                addenda = addendaNode
+                Dim padre As XmlNode = addenda.ParentNode
                 Dim padredoc As XmlDocument = padre.OwnerDocument
-                padre.RemoveChild(nodesddd)
-                Dim sw2 As StringWriter = New StringWriter()
-                Dim xw As XmlTextWriter = New XmlTextWriter(sw2)
+                padre.RemoveChild(addenda)
+                Dim textWriter As StringWriter = New StringWriter()
+                Dim xw As XmlTextWriter = New XmlTextWriter(textWriter)
                 padredoc.WriteTo(xw)
-                readr3 = New XmlNodeReader(padre)
+                documentReader = New XmlNodeReader(padre)
             Else
-                readr3 = New XmlNodeReader(gXMLXdoc)
+                documentReader = New XmlNodeReader(gXMLXdoc)
 
             End If
 
-            ds.ReadXml(readr3)
+            ds.ReadXml(documentReader)
 
             Dim tablaguardata As DataTable = New DataTable()
             ' Expects the first inferred table to hold a UUID column in its first row. Otherwise
