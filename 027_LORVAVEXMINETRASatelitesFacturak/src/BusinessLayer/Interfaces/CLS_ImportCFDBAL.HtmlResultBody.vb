@@ -33,7 +33,7 @@ Namespace BusinessLayer.Interfaces
         Private Const Const_Campo_SATEmisorNombre As String = "Const_Campo_SATEmisorNombre"
         Private Const Const_Campo_SATReceptorClave As String = "Const_Campo_SATReceptorClave"
         Private Const Const_Campo_Status As String = "Const_Campo_Status"
-        ' The stamp file path column and its UUID pattern, as the suppliers' mail (CLS_ImportCFDBAL.9) reads them.
+        ' The stamp file path column and its UUID pattern, as the suppliers' mail (CLS_ImportCFDBAL.AcuseProveedores) reads them.
         Private Shared ReadOnly Const_Campo_TFD_RuledPathFile As String = Na(765743433)
         Private Const Const_Campo_isEdit As String = "Const_Campo_isEdit"
         Private Const Const_Campo_isNew As String = "Const_Campo_isNew"
@@ -64,7 +64,7 @@ Namespace BusinessLayer.Interfaces
         Private Const ERROR_CODE_NUMBER_RFC_RECEPTOR_NF As String = "ERROR_CODE_NUMBER_RFC_RECEPTOR_NF"
         Private Const ERROR_CODE_NUMBER_VALIDATED As String = "ERROR_CODE_NUMBER_VALIDATED"
         Private Const ErrorCodeNumber As String = "ErrorCodeNumber"
-        ' The queue row's columns as ImportCFDs (CLS_ImportCFDBAL.2) names them for the same uses: the XML's text and
+        ' The queue row's columns as ImportCFDs (CLS_ImportCFDBAL.ImportCFDs) names them for the same uses: the XML's text and
         ' version (LoadComprobante2's arguments), the row's key (ValInterna's) and the receiver's RFC.
         Private Const Folio As String = "XML_CONTENT_COLUMN"
         Private Const Id As String = "strcodigo"
