@@ -14,18 +14,14 @@ Namespace BusinessLayer
         ''' Replaces the observation codes of the first invoice row with the matching bank names. On
         ''' any failure the dataset comes back with its observations unchanged.
         ''' </summary>
-        Private Function j(ByVal dts As DataSet) As DataSet
+        Private Function ReplaceObservacionesWithBankNames(ByVal dts As DataSet) As DataSet
             Try
 
 
                 Dim obj_data As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
                 Dim tbl As String = obj_data.GetHeaderTableName(FD_Maestra)
 
-                Dim Tbl_h As String
-
-                Tbl_h = tbl
-
-                If Not IsNothing(Tbl_h) Then
+                If Not IsNothing(tbl) Then
                     If Not dts.Tables(NameTables.Item_Comprobante.ClaseDatos) Is Nothing AndAlso dts.Tables(NameTables.Item_Comprobante.ClaseDatos).Rows.Count > 0 Then
                         ' Only the first row is read. Split does not trim, so "3, 7" yields "3"
                         ' and " 7".
@@ -40,7 +36,7 @@ Namespace BusinessLayer
                             qry_inner = String.Format("{0} {1} " & Item_Section.Id.GetDescription & "='{2}'", qry_inner, If(qry_inner = String.Empty, String.Empty, "OR"), Id.Replace("'", "''"))
                         Next
 
-                        Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select " & Item_Bank.NameBank & "   FROM {0} WHERE {1} ", Tbl_h, qry_inner), ConnectionString)
+                        Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select " & Item_Bank.NameBank & "   FROM {0} WHERE {1} ", tbl, qry_inner), ConnectionString)
                         If Not IsDBNull(dt) Then
                             Dim dato As String = String.Empty
                             For Each m As DataRow In dt.Rows
