@@ -22,7 +22,7 @@ Partial Public Class CLS_ComprobanteBAL
 
 #Region " - Protected Members - "
 
-    Dim a As Boolean
+    Dim m_IsXmlValid As Boolean
 
 #End Region
 

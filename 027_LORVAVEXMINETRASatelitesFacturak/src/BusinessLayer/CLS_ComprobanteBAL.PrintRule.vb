@@ -93,10 +93,10 @@ Namespace BusinessLayer
         ''' </summary>
         Public Function IsCFDXmlValid(ByVal XSDString As String, ByVal XMLString As String, ByRef ResultMessage As String) As Boolean
             Try
-                ' The result is kept in the fields a and b and not in locals, so calls to this
+                ' The result is kept in the fields m_IsXmlValid and m_XmlValidationMessage and not in locals, so calls to this
                 ' method on one instance must not overlap.
-                a = True ' True=Válido, False=No válido
-                b = String.Empty
+                m_IsXmlValid = True ' True=Válido, False=No válido
+                m_XmlValidationMessage = String.Empty
 
                 ' With no resolver, the reader does not fetch external resources named in the XML
                 ' while validating.
@@ -128,8 +128,8 @@ Namespace BusinessLayer
                 objXMLReader.Close()
                 ' The message holds every validation error, one per line, and is empty when the
                 ' XML is valid.
-                ResultMessage = b
-                Return a
+                ResultMessage = m_XmlValidationMessage
+                Return m_IsXmlValid
             Catch ex As UnauthorizedAccessException
                 Throw ex
             Catch ex As System.Exception
@@ -137,14 +137,14 @@ Namespace BusinessLayer
             End Try
         End Function
 
-        Private b As String
+        Private m_XmlValidationMessage As String
 
         ''' <summary>
         ''' Called once for each schema error or warning; any call marks the document as not valid.
         ''' </summary>
         Private Sub ReaderValidationEventHandler(ByVal sender As Object, ByVal e As ValidationEventArgs)
-            a = False
-            b += e.Message & vbCrLf
+            m_IsXmlValid = False
+            m_XmlValidationMessage += e.Message & vbCrLf
         End Sub
 
 #End Region
