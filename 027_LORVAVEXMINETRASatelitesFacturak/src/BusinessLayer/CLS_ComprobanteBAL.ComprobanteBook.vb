@@ -90,8 +90,8 @@ Partial Public Class CLS_ComprobanteBAL
 
     Public Function CheckIfBookExists(Year As Integer) As Boolean
         Dim result As Boolean
-        Dim flag As Boolean = True
-        Dim flag2 As Boolean = False
+        Dim BookFound As Boolean = True
+        Dim BookMissing As Boolean = False
         Try
             result = True
             Dim BookName As String = String.Format(gSystemConfig.CodeMask, CLS_ComprobanteDAO.BookName)
@@ -101,31 +101,31 @@ Partial Public Class CLS_ComprobanteBAL
             ' Every check is ANDed into result and the loop never stops early. The result is True
             ' only if the base book, the general book and all 12 monthly books exist.
             If BookBAL.ChkifBookExists(BookName) Then
-                result = result And flag
+                result = result And BookFound
             Else
-                result = result And flag2
+                result = result And BookMissing
             End If
 
             BookName = String.Format(gSystemConfig.CodeMask, My.Resources.eFacturaGeneral)
             If BookBAL.ChkifBookExists(BookName) Then
-                result = result And flag
+                result = result And BookFound
             Else
-                result = result And flag2
+                result = result And BookMissing
             End If
 
             ' A four-digit year keeps all four digits. The month is padded to two, so monthly
             ' names are the mask applied to BookName & year & "01" through "12", the same names
             ' CreateComprobanteBook builds.
-            Dim text As String = Format(Year, "00")
+            Dim sYear As String = Format(Year, "00")
             Dim i As Integer = 1
 
             Do
-                Dim text2 As String = Format(i, "00")
-                BookName = String.Format(gSystemConfig.CodeMask, CLS_ComprobanteDAO.BookName & text & text2)
+                Dim sMonth As String = Format(i, "00")
+                BookName = String.Format(gSystemConfig.CodeMask, CLS_ComprobanteDAO.BookName & sYear & sMonth)
                 If BookBAL.ChkifBookExists(BookName) Then
-                    result = result And flag
+                    result = result And BookFound
                 Else
-                    result = result And flag2
+                    result = result And BookMissing
                 End If
 
                 i += 1
@@ -143,9 +143,9 @@ Partial Public Class CLS_ComprobanteBAL
             ' Runs the one-time migration only when the template has a Cve_Doc above 0 and its
             ' stored version sorts below "3.0.34". String.Compare compares text, not numbers:
             ' "3.0.33" gives True, but "3.0.4" sorts above "3.0.34" and gives False.
-            Dim flag As Boolean = Not template.Cve_Doc <= 0 AndAlso String.Compare("3.0.34", template.Version, True) > 0
+            Dim NeedsBookMigration As Boolean = Not template.Cve_Doc <= 0 AndAlso String.Compare("3.0.34", template.Version, True) > 0
             Dim CLS_ComprobanteDAO As New CLS_ComprobanteDAO()
-            If flag Then
+            If NeedsBookMigration Then
 
                 CLS_ComprobanteDAO.VerifyExistingCFDBooks()
             End If
@@ -153,9 +153,9 @@ Partial Public Class CLS_ComprobanteBAL
             ' Covers the current year and the next one, so the next year's monthly books already
             ' exist before the year changes.
             Dim i As Integer = Now.Year
-            Dim num As Integer = Now.Year + 1
+            Dim LastYear As Integer = Now.Year + 1
 
-            While i <= num
+            While i <= LastYear
 
                 ' CheckIfBookExists is False when any one of the 14 books is missing.
                 ' CreateComprobanteBook then checks each book and creates only the missing ones.
@@ -168,7 +168,7 @@ Partial Public Class CLS_ComprobanteBAL
 
             ' The version is stamped only after both years were checked without an exception. If
             ' anything above fails, VerifyExistingCFDBooks runs again on the next call.
-            If flag Then
+            If NeedsBookMigration Then
                 template.Version = "3.0.34"
                 template.Update()
             End If
