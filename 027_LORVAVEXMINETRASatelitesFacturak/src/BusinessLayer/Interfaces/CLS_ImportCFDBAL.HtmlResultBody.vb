@@ -75,7 +75,7 @@ Namespace BusinessLayer.Interfaces
         Private Const SUPPLIER_VAL_INT_CUSTOMER As String = "SUPPLIER_VAL_INT_CUSTOMER"
         Private Const Serie As String = "importfaproteo"
 
-        Private et As LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_ImportCFDXMLDAO
+        Private m_ImportCFDXMLDAO As LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_ImportCFDXMLDAO
 
         ''' <summary>
         ''' The cells of one supplier's row (CreateHTMLResultBody opens the row and fills the [&amp;STR_...] marks): the
@@ -117,11 +117,11 @@ Namespace BusinessLayer.Interfaces
         ''' Delegates directly to the data layer; the return value is whatever count it reports.
         ''' </summary>
         Public Function Update() As Integer
-            Return Me.et.Update()
+            Return Me.m_ImportCFDXMLDAO.Update()
         End Function
 
         Public Function UpdateOnly() As Integer
-            Return Me.et.UpdateOnly()
+            Return Me.m_ImportCFDXMLDAO.UpdateOnly()
         End Function
 
 #End Region

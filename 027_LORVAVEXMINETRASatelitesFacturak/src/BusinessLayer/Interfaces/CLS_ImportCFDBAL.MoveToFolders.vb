@@ -24,8 +24,8 @@ Namespace BusinessLayer.Interfaces
     Partial Public Class CLS_ImportCFDBAL
 
 #Region "pseudo private"
-        Private eu As Integer
-        Private ev As Integer
+        Private m_MinSize As Integer
+        Private m_MaxSize As Integer
         Private e As String
         Private f As CLS_ComprobanteInfo.eCFDDirection
         Private g As String
@@ -133,15 +133,15 @@ Namespace BusinessLayer.Interfaces
             Try
                 Dim varBal As New CLS_ProjectVariableBAL
                 Dim varInfo As CLS_ProjectVariableInfo = varBal.GetProjectVariable("RS_ParName", "RS_ParName", "RS_MinSize")
-                ' If a variable is missing, eu or ev keeps its previous value. CInt rounds the
+                ' If a variable is missing, m_MinSize or m_MaxSize keeps its previous value. CInt rounds the
                 ' stored number and throws if it does not fit in an Integer.
                 If Not varInfo Is Nothing Then
-                    eu = CInt(varInfo.NumeroValue)
+                    m_MinSize = CInt(varInfo.NumeroValue)
                 End If
 
                 varInfo = varBal.GetProjectVariable("RS_ParName", "RS_ParName", "RS_MaxSize")
                 If Not varInfo Is Nothing Then
-                    ev = CInt(varInfo.NumeroValue)
+                    m_MaxSize = CInt(varInfo.NumeroValue)
                 End If
 
             Catch ex As Exception

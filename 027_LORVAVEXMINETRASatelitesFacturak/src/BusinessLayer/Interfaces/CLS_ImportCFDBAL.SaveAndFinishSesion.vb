@@ -293,7 +293,7 @@ Partial Public Class CLS_ImportCFDBAL
             Next
             ' Row changes are saved in one call after every row has been handled. A failure here
             ' is outside the per-row Try, so it reaches the caller.
-            et.Update()
+            m_ImportCFDXMLDAO.Update()
         End If
 
     End Function
@@ -313,14 +313,14 @@ Partial Public Class CLS_ImportCFDBAL
                 _row.Item(CLS_ImportCFDXMLFields._OmitirFactura) = True
                 ' The sign is flipped on every call, for example 3 becomes -3. A row still marked
                 ' IsValid=0 on a second call flips back to 3. A DBNull SubTipoCFD throws, which
-                ' ends the loop before et.Update.
+                ' ends the loop before m_ImportCFDXMLDAO.Update.
                 _row.Item(CLS_ImportCFDXMLFields._SubTipoCFD) = Convert.ToInt32(_row.Item(CLS_ImportCFDXMLFields._SubTipoCFD)) * -1
 
                 MoveToDeleteFolder(_row.Item(CLS_ImportCFDXMLFields._NewPathXmlTarget).ToString().Trim())
                 Dim _targetName As String = IO.Path.Combine(ProcessedDirectory, String.Format(Constants.cnstFolderCFDDeleteFormat, CFDDirection.ToString, _row.Item(CLS_ImportCFDXMLFields._Name).ToString()))
                 _row.Item(CLS_ImportCFDXMLFields._NewPathXmlTarget) = IO.Path.Combine(ProcessedDirectory, String.Format(Constants.cnstFolderCFDDeleteFormat, CFDDirection.ToString, _row.Item(CLS_ImportCFDXMLFields._Name).ToString()))
             Next
-            et.Update()
+            m_ImportCFDXMLDAO.Update()
         End If
     End Function
     Public Function InportComprobanteCBB(ComprobanteInfo As CLS_ComprobanteInfo) As Integer
@@ -329,7 +329,7 @@ Partial Public Class CLS_ImportCFDBAL
         Return _ret
     End Function
     Public Function GetImportCFDtable(UUID As String) As DataTable
-        Return et.GetImportCFDtable(UUID)
+        Return m_ImportCFDXMLDAO.GetImportCFDtable(UUID)
     End Function
     ''' <summary>
     ''' Does nothing when the target directory is empty or the source file does not exist. Creates
