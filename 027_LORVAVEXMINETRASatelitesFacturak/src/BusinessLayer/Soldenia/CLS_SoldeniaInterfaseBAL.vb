@@ -363,8 +363,7 @@ Namespace BusinessLayer.Soldenia
 
             Try
 
-                Dim str1 As StreamReader = File.OpenText(FileInfo.FileEncabezado)
-                str = str1
+                str = File.OpenText(FileInfo.FileEncabezado)
 
                 ' Fallback for the time when the field at the start of the third line is not a
                 ' valid time.
@@ -621,8 +620,7 @@ Namespace BusinessLayer.Soldenia
 
             Try
 
-                Dim str1 As StreamReader = File.OpenText(FileInfo.FileDetalle)
-                str = str1
+                str = File.OpenText(FileInfo.FileDetalle)
                 FileInfo.Detalle.Clear()
                 While Not str.EndOfStream()
                     cad = str.ReadLine()
@@ -821,8 +819,7 @@ Namespace BusinessLayer.Soldenia
             Dim bal As CLS_AddendaBAL
 
             Try
-                Dim str1 As StreamReader = File.OpenText(fileinfo.FileEncabezado)
-                str = str1
+                str = File.OpenText(fileinfo.FileEncabezado)
 
                 dats = GetLinesFile(str)
                 cadrfc = Mid(dats(0), 163, 15).Trim()
