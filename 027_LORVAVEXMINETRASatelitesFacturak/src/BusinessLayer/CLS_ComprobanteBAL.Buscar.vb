@@ -31,8 +31,7 @@ Namespace BusinessLayer
                 ' This replaces the shared DAO field, so later calls through other members of this
                 ' class use this new instance.
                 m_ComprobanteDAO = New CLS_ComprobanteDAO
-                Dim dtComprobantes As DataTable = m_ComprobanteDAO.GetComprobantesEmitidosRecPreFac(Anio, Mes)
-                Return dtComprobantes
+                Return m_ComprobanteDAO.GetComprobantesEmitidosRecPreFac(Anio, Mes)
             Catch ex As Exception
                 Throw
             End Try
@@ -113,8 +112,7 @@ Namespace BusinessLayer
 
         Function GetXml(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As String
             Try
-                Dim Contenido As String = m_ComprobanteDAO.GetXml(ComprobanteInfo)
-                Return Contenido
+                Return m_ComprobanteDAO.GetXml(ComprobanteInfo)
             Catch ex As Exception
                 ' Every GetXml overload wraps a data-layer failure in the same ErrorObtenerXML
                 ' text.
@@ -124,16 +122,14 @@ Namespace BusinessLayer
 
         Function GetXml(ByVal UUID As String, BookId As Integer) As String
             Try
-                Dim Contenido As String = m_ComprobanteDAO.GetXml(UUID, BookId)
-                Return Contenido
+                Return m_ComprobanteDAO.GetXml(UUID, BookId)
             Catch ex As Exception
                 Throw New Exception(String.Format(ResourcesFacturak.BusinessLayer.CLS_ComprobanteBAL_ErrorObtenerXML, ex.Message))
             End Try
         End Function
         Function GetXml(ByVal UUID As String) As String
             Try
-                Dim Contenido As String = m_ComprobanteDAO.GetXml(UUID)
-                Return Contenido
+                Return m_ComprobanteDAO.GetXml(UUID)
             Catch ex As Exception
                 Throw New Exception(String.Format(ResourcesFacturak.BusinessLayer.CLS_ComprobanteBAL_ErrorObtenerXML, ex.Message))
             End Try
@@ -142,8 +138,7 @@ Namespace BusinessLayer
 
         Function GetXmlAcuseCancelado(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As String
             Try
-                Dim Contenido As String = m_ComprobanteDAO.GetXmlAcuseCancelado(ComprobanteInfo)
-                Return Contenido
+                Return m_ComprobanteDAO.GetXmlAcuseCancelado(ComprobanteInfo)
             Catch ex As Exception
                 ' The cancellation-receipt overloads format their errors with the CLS_CadenalBAL
                 ' resource key.
@@ -153,16 +148,14 @@ Namespace BusinessLayer
 
         Function GetXmlAcuseCancelado(ByVal UUID As String, BookId As Integer) As String
             Try
-                Dim Contenido As String = m_ComprobanteDAO.GetXmlAcuseCancelado(UUID, BookId)
-                Return Contenido
+                Return m_ComprobanteDAO.GetXmlAcuseCancelado(UUID, BookId)
             Catch ex As Exception
                 Throw New Exception(String.Format(ResourcesFacturak.BusinessLayer.CLS_CadenalBAL_ErrorObtenerXMLAcuse, ex.Message))
             End Try
         End Function
         Function GetXmlAcuseCancelado(ByVal UUID As String) As String
             Try
-                Dim Contenido As String = m_ComprobanteDAO.GetXmlAcuseCancelado(UUID)
-                Return Contenido
+                Return m_ComprobanteDAO.GetXmlAcuseCancelado(UUID)
             Catch ex As Exception
                 Throw New Exception(String.Format(ResourcesFacturak.BusinessLayer.CLS_CadenalBAL_ErrorObtenerXMLAcuse, ex.Message))
             End Try

@@ -277,8 +277,7 @@ Partial Public Class CLS_ComprobanteBAL
     Public Function GetComprobanteTableSchema() As DataTable
         Try
             Me.m_ComprobanteDAO = New CLS_ComprobanteDAO
-            Dim dt As DataTable = Me.m_ComprobanteDAO.GetComprobanteTableSchema()
-            Return dt
+            Return Me.m_ComprobanteDAO.GetComprobanteTableSchema()
         Catch ex As Exception
             Throw ex
         End Try
@@ -287,8 +286,7 @@ Partial Public Class CLS_ComprobanteBAL
     Public Function GetComprobantesNoEnviadosConcentradorTable(anio As Integer, mes As Integer) As DataTable
         Try
             Me.m_ComprobanteDAO = New CLS_ComprobanteDAO
-            Dim dt As DataTable = Me.m_ComprobanteDAO.GetComprobantesNoEnviadosConcentradorTable(anio, mes)
-            Return dt
+            Return Me.m_ComprobanteDAO.GetComprobantesNoEnviadosConcentradorTable(anio, mes)
         Catch ex As Exception
             Throw ex
         End Try

@@ -429,8 +429,7 @@ Public Class CLS_FacturasCancelacion_BAL
 
     Public Function GetEntityObject(ByVal Id As Integer) As CLS_FacturasCancelacion_Info
         Try
-            Dim InvoiceBase As CLS_FacturasCancelacion_Info = FacturasCancelacionDAL.GetEntityObject(Id)
-            Return InvoiceBase
+            Return FacturasCancelacionDAL.GetEntityObject(Id)
         Catch ex As Exception
             Throw New Exception(String.Format("GetEntityObject(Metodo: GetEntityObject) ; ERROR : ({0})", ex.Message))
         End Try
@@ -438,8 +437,7 @@ Public Class CLS_FacturasCancelacion_BAL
 
     Public Function GetLastVerify() As String
         Try
-            Dim LastVerifyComp As String = FacturasCancelacionDAL.GetLastVerify
-            Return LastVerifyComp
+            Return FacturasCancelacionDAL.GetLastVerify
         Catch ex As Exception
             Throw New Exception(String.Format("GetLastVerify(Metodo: GetLastVerify) ; ERROR : ({0})", ex.Message))
         End Try
@@ -447,8 +445,7 @@ Public Class CLS_FacturasCancelacion_BAL
 
     Public Function GetEntityObjects() As List(Of CLS_FacturasCancelacion_Info)
         Try
-            Dim InvoicesList As List(Of CLS_FacturasCancelacion_Info) = FacturasCancelacionDAL.GetEntityObjects
-            Return InvoicesList
+            Return FacturasCancelacionDAL.GetEntityObjects
         Catch ex As Exception
             Throw New Exception(String.Format("GetEntityObjects(Metodo: GetEntityObjects) ; ERROR : ({0})", ex.Message))
         End Try
@@ -456,8 +453,7 @@ Public Class CLS_FacturasCancelacion_BAL
 
     Public Function GetEntityObjects(ByVal Tipo As CLS_FacturasCancelacion_Info.eTipoCancelacion) As List(Of CLS_FacturasCancelacion_Info)
         Try
-            Dim InvoicesList As List(Of CLS_FacturasCancelacion_Info) = FacturasCancelacionDAL.GetEntityObjects(Tipo)
-            Return InvoicesList
+            Return FacturasCancelacionDAL.GetEntityObjects(Tipo)
         Catch ex As Exception
             Throw New Exception(String.Format("GetEntityObjects(Metodo: GetEntityObjects) ; ERROR : ({0})", ex.Message))
         End Try
@@ -467,8 +463,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function GetEntityObjects(ByVal Tipo As CLS_FacturasCancelacion_Info.eTipoCancelacion, ByVal EstatusCancelacion As CLS_ComprobanteInfo.eEstatusCancelacion, Optional ByVal Horas As Integer = 0) As List(Of CLS_FacturasCancelacion_Info)
         Try
-            Dim InvoicesList As List(Of CLS_FacturasCancelacion_Info) = FacturasCancelacionDAL.GetEntityObjects(Tipo, EstatusCancelacion, Horas)
-            Return InvoicesList
+            Return FacturasCancelacionDAL.GetEntityObjects(Tipo, EstatusCancelacion, Horas)
         Catch ex As Exception
             Throw New Exception(String.Format("GetEntityObjects(Metodo: GetEntityObjects) ; ERROR : ({0})", ex.Message))
         End Try
@@ -479,8 +474,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function GetCancelacionesInfo(ByVal ListUUID As List(Of String), ByVal Tipo As CLS_FacturasCancelacion_Info.eTipoCancelacion, ByVal EstatusCancelacion As CLS_ComprobanteInfo.eEstatusCancelacion) As List(Of CLS_FacturasCancelacion_Info)
         Try
-            Dim CancelacionInfo As List(Of CLS_FacturasCancelacion_Info) = FacturasCancelacionDAL.GetCancelacionesInfo(ListUUID, Tipo, EstatusCancelacion)
-            Return CancelacionInfo
+            Return FacturasCancelacionDAL.GetCancelacionesInfo(ListUUID, Tipo, EstatusCancelacion)
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelacionesInfo(Metodo: GetCancelacionesInfo) ; ERROR : ({0})", ex.Message))
         End Try
@@ -488,8 +482,7 @@ Public Class CLS_FacturasCancelacion_BAL
 
     Public Function GetEntityObject(ByVal EntityRow As DataRow) As CLS_FacturasCancelacion_Info
         Try
-            Dim InvoiceBase As CLS_FacturasCancelacion_Info = FacturasCancelacionDAL.GetEntityObject(EntityRow)
-            Return InvoiceBase
+            Return FacturasCancelacionDAL.GetEntityObject(EntityRow)
         Catch ex As Exception
             Throw New Exception(String.Format("GetEntityObject(Metodo: GetEntityObject) ; ERROR : ({0})", ex.Message))
         End Try
@@ -537,8 +530,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Function GetComprobantesByRangeDate(ByVal dInicio As Date, ByVal dFinal As Date, ByVal tipoComprobante As Integer) As List(Of CLS_FacturasCancelacion_Info)
         Try
-            Dim InvoicesList As List(Of CLS_FacturasCancelacion_Info) = FacturasCancelacionDAL.GetComprobantesByRangeDate(dInicio, dFinal, tipoComprobante)
-            Return InvoicesList
+            Return FacturasCancelacionDAL.GetComprobantesByRangeDate(dInicio, dFinal, tipoComprobante)
         Catch ex As Exception
             Throw New Exception(String.Format("GetComprobantesByRangeDate(Metodo: GetComprobantesByRangeDate) ; ERROR : ({0})", ex.Message))
         End Try
@@ -549,8 +541,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Function GetComprobantesByDate(ByVal dInicio As Date, ByVal dFinal As Date, ByVal tipoComprobante As Integer) As DataTable
         Try
-            Dim table As DataTable = FacturasCancelacionDAL.GetComprobantesByDate(dInicio, dFinal, tipoComprobante)
-            Return table
+            Return FacturasCancelacionDAL.GetComprobantesByDate(dInicio, dFinal, tipoComprobante)
         Catch ex As Exception
             Throw New Exception(String.Format("GetComprobantesByRangeDate(Metodo: GetComprobantesByRangeDate) ; ERROR : ({0})", ex.Message))
         End Try
@@ -561,8 +552,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function GetCancelacionesPendientes(ByVal Tipo As CLS_FacturasCancelacion_Info.eTipoCancelacion, Optional LoadOnlyInProcess As Boolean = False) As DataTable
         Try
-            Dim Table As DataTable = FacturasCancelacionDAL.GetCancelacionesPendientes(Tipo, LoadOnlyInProcess)
-            Return Table
+            Return FacturasCancelacionDAL.GetCancelacionesPendientes(Tipo, LoadOnlyInProcess)
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelacionesPendientes(Metodo: GetCancelacionesPendientes) ; ERROR : ({0})", ex.Message))
         End Try
@@ -574,8 +564,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function GetCancelacionesPendientesPorClasificacion(ByVal Tipo As CLS_FacturasCancelacion_Info.eTipoCancelacion, ByVal Clasificaciones As List(Of String), Optional LoadOnlyInProcess As Boolean = False) As DataTable
         Try
-            Dim Table As DataTable = FacturasCancelacionDAL.GetCancelacionesPendientesPorClasificacion(Tipo, Clasificaciones, LoadOnlyInProcess)
-            Return Table
+            Return FacturasCancelacionDAL.GetCancelacionesPendientesPorClasificacion(Tipo, Clasificaciones, LoadOnlyInProcess)
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelacionesPendientesPorClasificacion(Metodo: GetCancelacionesPendientesPorClasificacion) ; ERROR : ({0})", ex.Message))
         End Try
@@ -585,8 +574,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function GetCancelaciones(ByVal ListUUID As List(Of String)) As DataTable
         Try
-            Dim Table As DataTable = FacturasCancelacionDAL.GetCancelaciones(ListUUID)
-            Return Table
+            Return FacturasCancelacionDAL.GetCancelaciones(ListUUID)
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelaciones(Metodo: GetCancelaciones) ; ERROR : ({0})", ex.Message))
         End Try
@@ -594,8 +582,7 @@ Public Class CLS_FacturasCancelacion_BAL
 
     Public Function GetCancelacionesPorResponderSinEmisor() As List(Of CLS_FacturasCancelacion_Info)
         Try
-            Dim Res As List(Of CLS_FacturasCancelacion_Info) = FacturasCancelacionDAL.GetCancelacionesPorResponderSinRFCEmisor()
-            Return Res
+            Return FacturasCancelacionDAL.GetCancelacionesPorResponderSinRFCEmisor()
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelacionesPorResponderSinEmisor(Metodo: GetCancelacionesPorResponderSinEmisor) ; ERROR : ({0})", ex.Message))
         End Try
@@ -603,8 +590,7 @@ Public Class CLS_FacturasCancelacion_BAL
 
     Public Function GetCancelacionesPorResponderSinRFCEmisorConEstatusEnProceso() As List(Of CLS_FacturasCancelacion_Info)
         Try
-            Dim Res As List(Of CLS_FacturasCancelacion_Info) = FacturasCancelacionDAL.GetCancelacionesPorResponderSinRFCEmisorConEstatusEnProceso()
-            Return Res
+            Return FacturasCancelacionDAL.GetCancelacionesPorResponderSinRFCEmisorConEstatusEnProceso()
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelacionesPorResponderSinEmisor(Metodo: GetCancelacionesPorResponderSinEmisor) ; ERROR : ({0})", ex.Message))
         End Try
@@ -615,8 +601,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function GetCancelacionesDetails(ByVal Ids As List(Of Integer)) As DataTable
         Try
-            Dim Table As DataTable = FacturasCancelacionDAL.GetCancelacionesDetails(Ids)
-            Return Table
+            Return FacturasCancelacionDAL.GetCancelacionesDetails(Ids)
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelacionesDetails(Metodo: GetCancelacionesDetails) ; ERROR : ({0})", ex.Message))
         End Try
@@ -626,8 +611,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function ExisteComprobante(ByVal UUID As String) As Boolean
         Try
-            Dim bExiste As Boolean = FacturasCancelacionDAL.ExisteComprobante(UUID)
-            Return bExiste
+            Return FacturasCancelacionDAL.ExisteComprobante(UUID)
         Catch ex As Exception
             Throw New Exception(String.Format("ExisteComprobante(Metodo: ExisteComprobante) ; ERROR : ({0})", ex.Message))
         End Try
@@ -639,8 +623,7 @@ Public Class CLS_FacturasCancelacion_BAL
     ''' </summary>
     Public Function GetCancelacionInfo(ByVal UUID As String) As CLS_FacturasCancelacion_Info
         Try
-            Dim CancelacionInfo As CLS_FacturasCancelacion_Info = FacturasCancelacionDAL.GetCancelacionInfo(UUID)
-            Return CancelacionInfo
+            Return FacturasCancelacionDAL.GetCancelacionInfo(UUID)
         Catch ex As Exception
             Throw New Exception(String.Format("GetCancelacionInfo(Metodo: GetCancelacionInfo) ; ERROR : ({0})", ex.Message))
         End Try

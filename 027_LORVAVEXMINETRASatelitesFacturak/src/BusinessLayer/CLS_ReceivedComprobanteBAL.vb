@@ -1073,8 +1073,7 @@ Public Class CLS_ReceivedComprobanteBAL
             strSQL.AppendLine("GO")
             ' Any failure, including adding a column that already exists, returns False instead of
             ' throwing.
-            Dim result As Boolean = (SqlHelper.ExecuteNonQuery(strSQL.ToString, ConnectionString) <> 0)
-            Return result
+            Return (SqlHelper.ExecuteNonQuery(strSQL.ToString, ConnectionString) <> 0)
         Catch ex As Exception
             Return False
         End Try
@@ -1086,8 +1085,7 @@ Public Class CLS_ReceivedComprobanteBAL
     ''' <param name="UUID">UUID del comprobante</param>
     Public Function GetComprobante(UUID As String) As CLS_ComprobanteInfo
         Try
-            Dim comprobanteInfo As CLS_ComprobanteInfo = dn.GetComprobante(UUID)
-            Return comprobanteInfo
+            Return dn.GetComprobante(UUID)
         Catch ex As Exception
             Throw New Exception(String.Format("Error al obtener el comprobante. {0}", ex.Message))
         End Try
@@ -1114,8 +1112,7 @@ Public Class CLS_ReceivedComprobanteBAL
     ''' <returns>xml del acuse de cancelación</returns>
     Public Function GetXmlAcuseCancelado(UUID As String) As String
         Try
-            Dim xml As String = dn.GetXmlAcuseCancelado(UUID)
-            Return xml
+            Return dn.GetXmlAcuseCancelado(UUID)
         Catch ex As Exception
             Throw New Exception(String.Format("Error al obtener el acuse de cancelación. {0}", ex.Message))
         End Try

@@ -129,8 +129,7 @@ Namespace BusinessLayer
             Try
                 ' An Id greater than 0 means an existing row, so it is updated. An Id of 0 or a
                 ' negative Id inserts a new row.
-                Dim result As Integer = CInt(If(UsuarioAgrupacionInfo.Id > 0, dal.Update(UsuarioAgrupacionInfo), dal.Insert(UsuarioAgrupacionInfo)))
-                Return result
+                Return CInt(If(UsuarioAgrupacionInfo.Id > 0, dal.Update(UsuarioAgrupacionInfo), dal.Insert(UsuarioAgrupacionInfo)))
             Catch ex As Exception
                 Throw New Exception(String.Format(MM_EXCEPTION, ex.Message))
             End Try

@@ -165,8 +165,7 @@ Namespace BusinessLayer.Complementos
         ''' </summary>
         Public Function GetComplementsByOperacionId(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionId As Integer) As CLS_LeyendasFiscalesInfo
             Try
-                Dim oReturnComplements As CLS_LeyendasFiscalesInfo = eyDAO.GetComplementsByOperacionId(SerieInfo.BookId, OperacionId)
-                Return oReturnComplements
+                Return eyDAO.GetComplementsByOperacionId(SerieInfo.BookId, OperacionId)
             Catch ex As Exception
                 Throw ex
             End Try

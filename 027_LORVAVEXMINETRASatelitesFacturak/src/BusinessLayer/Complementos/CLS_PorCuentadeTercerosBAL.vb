@@ -504,8 +504,7 @@ Public Class CLS_PorCuentadeTercerosBAL
     ''' </summary>
     Public Function GetComplementsByOperacionId(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionId As Integer) As List(Of CLS_PorCuentadeTercerosInfo)
         Try
-            Dim Complements As List(Of CLS_PorCuentadeTercerosInfo) = DAO.GetComplementsByOperacionId(SerieInfo.BookId, OperacionId)
-            Return Complements
+            Return DAO.GetComplementsByOperacionId(SerieInfo.BookId, OperacionId)
         Catch ex As Exception
             Throw ex
         End Try

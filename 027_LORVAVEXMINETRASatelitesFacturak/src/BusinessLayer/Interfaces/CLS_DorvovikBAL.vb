@@ -12,8 +12,7 @@ Public Class CLS_DorvovikBAL
         Try
             ' Every call replaces the field with a new data-access object.
             DAO = New CLS_DorvovikDAO
-            Dim dtResult As DataTable = DAO.GetLayoutFromReceived(FechaInicial, FechaFinal)
-            Return dtResult
+            Return DAO.GetLayoutFromReceived(FechaInicial, FechaFinal)
         Catch dEx As Exception
             Throw dEx
         End Try

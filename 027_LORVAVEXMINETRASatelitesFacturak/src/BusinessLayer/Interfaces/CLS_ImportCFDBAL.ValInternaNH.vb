@@ -39,8 +39,7 @@ Namespace BusinessLayer.Interfaces
                 Dim config As GeneralConfig = LoadConfig()
 
                 If Not config Is Nothing Then
-                    Dim bret As Boolean = config.PdfSearchTextInImages
-                    Return bret
+                    Return config.PdfSearchTextInImages
                 End If
             Catch ex As Exception
             End Try

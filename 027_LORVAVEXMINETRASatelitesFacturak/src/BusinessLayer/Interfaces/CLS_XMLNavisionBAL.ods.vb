@@ -248,8 +248,7 @@ Public Class CLS_XMLNavisionBAL
     Public Function LoadGeneralConfiguracion() As CLS_XMLNavisionInfo
         _dao = New CLS_XMLNavisionDAO
 
-        Dim navisionConfig As CLS_XMLNavisionInfo = _dao.NavisionConfiguration
-        Return navisionConfig
+        Return _dao.NavisionConfiguration
     End Function
 
     ''' <summary>

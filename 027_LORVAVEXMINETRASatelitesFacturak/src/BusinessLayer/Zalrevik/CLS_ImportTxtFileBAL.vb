@@ -135,8 +135,7 @@ Public Class CLS_ImportTxtFileBAL
             If DataArray IsNot Nothing AndAlso DataArray.Length > 0 Then
                 If DataArray.Length > Position Then
                     ' Values are trimmed, so a field of only spaces becomes "".
-                    Dim result As String = DataArray(Position).ToString.Trim
-                    Return result
+                    Return DataArray(Position).ToString.Trim
                 Else
                     Throw New Exception("Rango de datos incorrecto")
                 End If
@@ -164,8 +163,7 @@ Public Class CLS_ImportTxtFileBAL
                     If String.IsNullOrWhiteSpace(data) OrElse Decimal.TryParse(data.Trim(), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, parsed) Then
                         ' Val reads the number always with "." as the decimal separator, and
                         ' yields 0 for empty text.
-                        Dim result As Decimal = Val(data.ToString.Trim())
-                        Return result
+                        Return Val(data.ToString.Trim())
                     Else
                         Throw New Exception(String.Format("El {0} registro no es un numero valido, debe verificar la estructura del archivo procesado", Position))
                     End If
