@@ -69,8 +69,7 @@ Namespace DataLayer
             ' Every row gets one extra constant column holding the catalog caption. The brackets
             ' let the book name serve as the table name.
             Dim strSql As String = "select *,'{1}' from [{0}]"
-            Dim dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Motivo de traslado"), Me.ConnectionString)
-            Return dt
+            Return DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Motivo de traslado"), Me.ConnectionString)
         End Function
         ''' <summary>
         ''' Returns the help entry Id for this book and creates the entry on first use. Returns 0

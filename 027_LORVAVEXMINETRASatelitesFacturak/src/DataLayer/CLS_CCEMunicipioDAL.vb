@@ -68,8 +68,7 @@ Namespace DataLayer
         Public Function GetCatalogo() As DataTable
             ' Each row gets one extra constant column with the catalog caption.
             Dim strSql As String = "select *,'{1}' from [{0}]"
-            Dim dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Municipios y delegaciones que pertenecen a las entidades federativas de México"), Me.ConnectionString)
-            Return dt
+            Return DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Municipios y delegaciones que pertenecen a las entidades federativas de México"), Me.ConnectionString)
         End Function
         ''' <summary>
         ''' Returns the existing help entry Id for this book or inserts a new one. Returns 0 if the

@@ -67,8 +67,7 @@ Namespace DataLayer
         Public Function GetCatalogo() As DataTable
             ' Each row gets one extra constant column holding the catalog caption.
             Dim strSql As String = "select *,'{1}' from [{0}]"
-            Dim dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Unidad de aduana"), Me.ConnectionString)
-            Return dt
+            Return DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Unidad de aduana"), Me.ConnectionString)
         End Function
         ''' <summary>
         ''' Returns this book's help entry Id, inserting the entry on first use. Returns 0 when

@@ -62,8 +62,7 @@ Namespace DataLayer
         Public Function GetCatalogo() As DataTable
             ' Each row gets one extra constant column holding the caption.
             Dim strSql As String = "select *,'{1}' from [{0}]"
-            Dim dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Aduana utilizada para el traslado de los bienes o mercancias."), Me.ConnectionString)
-            Return dt
+            Return DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, Me.m_BookName, "Aduana utilizada para el traslado de los bienes o mercancias."), Me.ConnectionString)
         End Function
 
     End Class

@@ -64,8 +64,7 @@ Namespace DataLayer
         Public Function GetCatalogo() As DataTable
             ' Each row gets one extra constant column holding the caption.
             Dim strSql As String = "select *,'{1}' from [{0}]"
-            Dim dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, m_BookName, "Datos de clave de producto o servicio."), Me.ConnectionString)
-            Return dt
+            Return DataAccess.SqlHelper.ExecuteDatatable(String.Format(strSql, m_BookName, "Datos de clave de producto o servicio."), Me.ConnectionString)
         End Function
         ''' <summary>
         ''' Returns the help entry Id for this book, inserting the entry on first use. Returns 0

@@ -83,9 +83,7 @@ Namespace DataLayer
             'Comodin CodBloqueo, FieldOrder, Orden
 
             query = String.Format(query, _Bloq, "cb_clave", "Asc")
-            Dim dt_CatalogoCFDI As DataTable = SqlHelper.ExecuteDatatable(query, ConnectionString)
-
-            Return dt_CatalogoCFDI
+            Return SqlHelper.ExecuteDatatable(query, ConnectionString)
         End Function
 
         ''' <summary>

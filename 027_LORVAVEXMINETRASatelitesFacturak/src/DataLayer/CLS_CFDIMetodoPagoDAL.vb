@@ -82,9 +82,7 @@ Namespace DataLayer
             'Comodin CodBloqueo, FieldOrder
 
             query = String.Format(query, _Bloq, "cb_clave")
-            Dim dt_CatalogoCFDI As DataTable = SqlHelper.ExecuteDatatable(query, ConnectionString)
-
-            Return dt_CatalogoCFDI
+            Return SqlHelper.ExecuteDatatable(query, ConnectionString)
         End Function
 
         ''' <summary>

@@ -86,9 +86,7 @@ Namespace DataLayer
             'Comodin CodBloqueo, FieldOrder
 
             query = String.Format(query, _Bloq, "cb_clave")
-            Dim dt_CatalogoCFDI As DataTable = SqlHelper.ExecuteDatatable(query, ConnectionString)
-
-            Return dt_CatalogoCFDI
+            Return SqlHelper.ExecuteDatatable(query, ConnectionString)
         End Function
 
     End Class
@@ -168,9 +166,7 @@ Namespace DataLayer
             'Comodin CodBloqueo, FieldOrder
 
             query = String.Format(query, _Bloq, "cb_clave")
-            Dim dt_CatalogoCFDI As DataTable = SqlHelper.ExecuteDatatable(query, ConnectionString)
-
-            Return dt_CatalogoCFDI
+            Return SqlHelper.ExecuteDatatable(query, ConnectionString)
         End Function
 
     End Class

@@ -145,8 +145,7 @@ Namespace DataLayer
 				_Script.AppendLine(String.Format("--ALTER TABLE {0} DROP CONSTRAINT if exists PK_{0} ;", TableName))
 				_Script.AppendLine("--ALTER TABLE {0} ADD CONSTRAINT PK_{0}  PRIMARY KEY (IDN_EFCB_ConfiguracionPAC);")
 				_Script.AppendLine("GO")
-				Dim Consecutivo As Integer = CInt(SqlHelper.ExecuteScalar(_Script.ToString(), Me.ConnectionString))
-				Return Consecutivo
+				Return CInt(SqlHelper.ExecuteScalar(_Script.ToString(), Me.ConnectionString))
 			Catch ex As Exception
 				' The error goes to the console, then is rethrown with its message only.
 				Console.WriteLine(String.Format("Error--> {0}", ex.Message))

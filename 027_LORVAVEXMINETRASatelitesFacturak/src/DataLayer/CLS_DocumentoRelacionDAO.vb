@@ -133,9 +133,7 @@ Partial Public Class CLS_DocumentoRelacionDAO
     Public Function GetDocumentosRelacionTable() As DataTable
         Try
             Dim TableName = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-            Dim Datos As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} ORDER BY Id", TableName), ConnectionString)
-
-            Return Datos
+            Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} ORDER BY Id", TableName), ConnectionString)
 
         Catch ex As Exception
             Throw ex
@@ -252,9 +250,7 @@ Partial Public Class CLS_DocumentoRelacionDAO
     Public Function GetDocumentosRelacionTableAnticipos(ByVal ComprobanteBookId As Integer, ByVal ComprobanteId As Integer, Optional ByVal Filtro As String = "") As DataTable
         Try
             Dim TableName = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-            Dim Datos As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE ComprobanteBookId = {1} AND ComprobanteId = {2} {3} ORDER BY Id", TableName, ComprobanteBookId, ComprobanteId, Filtro), ConnectionString)
-
-            Return Datos
+            Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE ComprobanteBookId = {1} AND ComprobanteId = {2} {3} ORDER BY Id", TableName, ComprobanteBookId, ComprobanteId, Filtro), ConnectionString)
 
         Catch ex As Exception
             Throw ex

@@ -535,8 +535,7 @@ Public Class CLS_FacturasCancelacion_DAL
                 ' Both bounds are sent as date text; BETWEEN includes both ends.
                 Dim strSQL As String = String.Format("SELECT * FROM {0} WHERE {1} AND [{2}] BETWEEN '{3}' AND '{4}'", HeaderTableName, filterExpression, "fecha!", dInicio.ToString("yyyy-MM-dd"), dFinal.ToString("yyyy-MM-dd '00:00:00'"))
 
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(strSQL, ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(strSQL, ConnectionString)
             Else
                 Throw New Exception(String.Format("No se ha podido determinar el nombre de la tabla del libro '{0}'.", BookName))
             End If
@@ -747,8 +746,7 @@ Salir:
                     strUUID &= strUUIDItem
                 Next
             End If
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE ID_FACTURA_CANCELACION_DETALLE IN ({1})", DetailTableName, If(String.IsNullOrWhiteSpace(strUUID), 0, strUUID)), ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE ID_FACTURA_CANCELACION_DETALLE IN ({1})", DetailTableName, If(String.IsNullOrWhiteSpace(strUUID), 0, strUUID)), ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("No fue posible obtener la información de las cancelaciones proporcionadas. Error: {0}", ex.Message))
         End Try

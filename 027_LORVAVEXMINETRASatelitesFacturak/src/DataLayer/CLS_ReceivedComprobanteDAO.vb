@@ -98,8 +98,7 @@ Namespace DataLayer
 
         Public Function InsertCBB(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As Integer
             Try
-                Dim iReturn As Integer = (New CLS_ComprobanteDAO() With {.ConnectionString = ConnectionString}).Insert(ComprobanteInfo, BookName)
-                Return iReturn
+                Return (New CLS_ComprobanteDAO() With {.ConnectionString = ConnectionString}).Insert(ComprobanteInfo, BookName)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -259,8 +258,7 @@ Namespace DataLayer
                 Next
                 Dim oDAOMaestra As New CLS_MAESTRA() With {.ConnectionString = Me.ConnectionString}
                 Dim HeaderTableName As String = oDAOMaestra.GetHeaderTableName(BookName)
-                Dim exists As Boolean = CInt(SqlHelper.ExecuteScalar(String.Format("SELECT COUNT([UUID]) FROM {0} WHERE [UUID] IN({1})", HeaderTableName, filter), ConnectionString)) = uuidos
-                Return exists
+                Return CInt(SqlHelper.ExecuteScalar(String.Format("SELECT COUNT([UUID]) FROM {0} WHERE [UUID] IN({1})", HeaderTableName, filter), ConnectionString)) = uuidos
             Catch ex As Exception
                 Throw New Exception(String.Format("Al verificar existencia del grupo de comprobantes, Mensaje: {0}", ex.Message))
             End Try

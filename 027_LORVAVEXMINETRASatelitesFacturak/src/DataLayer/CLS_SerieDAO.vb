@@ -465,8 +465,7 @@ Namespace DataLayer
         Public Function GetSeriesTable() As DataTable
             Try
                 Dim tableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0}", tableName), ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0}", tableName), ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -475,8 +474,7 @@ Namespace DataLayer
         Public Function GetSeriesComprobantesTables() As DataTable
             Try
                 Dim tableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE OPERATIONTYPE<>13", tableName), ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE OPERATIONTYPE<>13", tableName), ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -487,8 +485,7 @@ Namespace DataLayer
                 Dim maestra As New CLS_MAESTRA() With {.ConnectionString = ConnectionString}
                 Dim SeriesTable As String = maestra.GetHeaderTableName(BookName)
                 Dim ComprobanteTable As String = maestra.GetHeaderTableName("__STRUCTURE_EMISOR_FACTURAK3.3_COMPROBANTES__")
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT SERIES.* FROM {0} SERIES LEFT JOIN {1} FACTURAS ON SERIES.SERIE=FACTURAS.Serie WHERE {2}", SeriesTable, ComprobanteTable, Filtro), ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(String.Format("SELECT SERIES.* FROM {0} SERIES LEFT JOIN {1} FACTURAS ON SERIES.SERIE=FACTURAS.Serie WHERE {2}", SeriesTable, ComprobanteTable, Filtro), ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -497,8 +494,7 @@ Namespace DataLayer
         Public Function GetSeriesDetailsTable() As DataTable
             Try
                 Dim tableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetDetailTableName(BookName)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0}", tableName), ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0}", tableName), ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -660,8 +656,7 @@ Namespace DataLayer
         Public Function SetNextFolio(ByVal SerieInfo As CLS_SerieInfo) As Integer
             Try
                 Dim TableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-                Dim rows As Integer = SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET NEXTFOLIO = NEXTFOLIO+1 WHERE ID = {1}", TableName, SerieInfo.Id.ToString()), ConnectionString)
-                Return rows
+                Return SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET NEXTFOLIO = NEXTFOLIO+1 WHERE ID = {1}", TableName, SerieInfo.Id.ToString()), ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio() : {0}", ex.Message))
             End Try
@@ -671,8 +666,7 @@ Namespace DataLayer
             Try
                 Dim TableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
                 Dim sentence = String.Format("UPDATE {0} SET NEXTFOLIO = NEXTFOLIO+1 WHERE ID = {1}", TableName, SerieInfo.Id.ToString())
-                Dim rows As Integer = CLS_SQLCommandWithTransaction.ExecuteNonQuery(sentence)
-                Return rows
+                Return CLS_SQLCommandWithTransaction.ExecuteNonQuery(sentence)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio() : {0}", ex.Message))
             End Try
@@ -687,8 +681,7 @@ Namespace DataLayer
         Public Function SetNextFolioTo(ByVal SerieInfo As CLS_SerieInfo, ByVal NextFolio As Long) As Integer
             Try
                 Dim TableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-                Dim rows As Integer = SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET NEXTFOLIO = {2} WHERE ID = {1}", TableName, SerieInfo.Id.ToString(), NextFolio), ConnectionString)
-                Return rows
+                Return SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET NEXTFOLIO = {2} WHERE ID = {1}", TableName, SerieInfo.Id.ToString(), NextFolio), ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio() : {0}", ex.Message))
             End Try
@@ -704,8 +697,7 @@ Namespace DataLayer
             Try
                 Dim TableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
                 Dim sentence As String = String.Format("UPDATE {0} SET NEXTFOLIO = {2} WHERE ID = {1}", TableName, SerieInfo.Id.ToString(), NextFolio)
-                Dim rows As Integer = CLS_SQLComandWithTransact.ExecuteNonQuery(sentence)
-                Return rows
+                Return CLS_SQLComandWithTransact.ExecuteNonQuery(sentence)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio() : {0}", ex.Message))
             End Try
@@ -832,8 +824,7 @@ Namespace DataLayer
         Public Function VerifyIfExistSerialKey(ByVal SerialKey As String) As DataTable
             Try
                 Dim tableName = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetDetailTableName(BookName)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT 1 FROM {0}", tableName), ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(String.Format("SELECT 1 FROM {0}", tableName), ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio() : {0}", ex.Message))
             End Try

@@ -293,9 +293,7 @@ Public Class CLS_TipoComprobanteDAO
 
             Dim HeadrTable As String = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}.GetHeaderTableName("eFact_OperType")
 
-            Dim tbCfdTypes As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0}", HeadrTable), ConnectionString)
-
-            Return tbCfdTypes
+            Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0}", HeadrTable), ConnectionString)
 
         Catch ex As Exception
             Throw ex
@@ -310,9 +308,7 @@ Public Class CLS_TipoComprobanteDAO
 
             ' Only a NULL eFO_Report is excluded. The empty string written by
             ' VerifyDefaultCFDTypes for payment receipts still matches.
-            Dim tbCfdTypes As DataTable = SqlHelper.ExecuteDatatable("SELECT * FROM " & HeadrTable & " WHERE eFO_Report IS NOT NULL", ConnectionString)
-
-            Return tbCfdTypes
+            Return SqlHelper.ExecuteDatatable("SELECT * FROM " & HeadrTable & " WHERE eFO_Report IS NOT NULL", ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try

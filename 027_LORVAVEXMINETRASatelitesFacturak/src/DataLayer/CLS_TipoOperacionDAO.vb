@@ -181,9 +181,7 @@ Namespace DataLayer
 
                 If dtTiposOperacion.Rows.Count > 0 Then
 
-                    Dim TipoOperacionInfo As CLS_TipoOperacionInfo = GetTipoOperacion(dtTiposOperacion.Rows(0))
-
-                    Return TipoOperacionInfo
+                    Return GetTipoOperacion(dtTiposOperacion.Rows(0))
 
                 Else
 
@@ -213,9 +211,7 @@ Namespace DataLayer
 
                 If dtTiposOperacion.Rows.Count > 0 Then
 
-                    Dim TipoOperacionInfo As CLS_TipoOperacionInfo = GetTipoOperacion(dtTiposOperacion.Rows(0))
-
-                    Return TipoOperacionInfo
+                    Return GetTipoOperacion(dtTiposOperacion.Rows(0))
 
                 Else
 

@@ -368,9 +368,7 @@ Namespace DataLayer.Interfaces
 
                     End With
 
-                    Dim retValue As Integer = SqlHelper.ExecuteNonQuery(SQLStatement.ToString, ConnectionString)
-
-                    Return retValue
+                    Return SqlHelper.ExecuteNonQuery(SQLStatement.ToString, ConnectionString)
                 Else
                     Throw New Exception("Objeto de operacion nulo.")
                 End If
@@ -437,9 +435,7 @@ Namespace DataLayer.Interfaces
 
                     End With
 
-                    Dim retValue As Integer = SqlHelper.ExecuteNonQuery(SQLStatement.ToString, ConnectionString)
-
-                    Return retValue
+                    Return SqlHelper.ExecuteNonQuery(SQLStatement.ToString, ConnectionString)
                 Else
                     Throw New Exception("Objeto de operacion nulo.")
                 End If

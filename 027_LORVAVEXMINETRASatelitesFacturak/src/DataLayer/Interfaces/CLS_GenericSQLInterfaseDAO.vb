@@ -151,8 +151,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             ' Together with prs_empresa, this completes the GROUP BY, giving one row per company
             ' and emi_rfc pair.
             Query.AppendLine(String.Format(" ,INVO.{0};", "emi_rfc"))
-            Dim result As DataTable = SqlHelper.ExecuteDatatable(Query.ToString(), ConnectionString)
-            Return result
+            Return SqlHelper.ExecuteDatatable(Query.ToString(), ConnectionString)
         Catch ex As Exception
             Dim msg As String = $"Error al obtener las facturas por procesar FACTURAK: {ex.Message}"
             Console.WriteLine(msg)
@@ -177,8 +176,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             ' estatusFactura.
             Query.AppendLine(String.Format(" WHERE {0}.estatusDeclaracion <> 1 AND({0}.status = 8 OR {0}.status = 6) ", "PAGO"))
             Query.AppendLine(String.Format(" GROUP BY PAGO.prs_empresa,PAGO.{0};", "emi_RFC"))
-            Dim result As DataTable = SqlHelper.ExecuteDatatable(Query.ToString(), ConnectionString)
-            Return result
+            Return SqlHelper.ExecuteDatatable(Query.ToString(), ConnectionString)
         Catch ex As Exception
             Dim msg As String = $"Error al obtener las facturas por procesar PAGOS: {ex.Message}"
             Console.WriteLine(msg)
@@ -371,8 +369,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             Query.AppendLine(String.Format(" ,INVO.{0}", "ind_repet"))
             Query.AppendLine(String.Format(" ,INVO.{0}", "nom_cortos"))
             Query.AppendLine(String.Format(" ,INVO.{0};", "emi_rfc"))
-            Dim result As DataTable = SqlHelper.ExecuteDatatable(Query.ToString(), ConnectionString)
-            Return result
+            Return SqlHelper.ExecuteDatatable(Query.ToString(), ConnectionString)
         Catch ex As Exception
             Dim msg As String = $"Error al obtener las facturas por procesar FACTURAK: {ex.Message}"
             Console.WriteLine(msg)

@@ -319,8 +319,7 @@ Partial Public Class CLS_InterfaseBrararaDAO
                 m_StringBuilder.AppendLine($"ORDER BY CodigoAt ")
                 m_StringBuilder.AppendLine("")
                 Dim m_CommandText As String = m_StringBuilder.ToString()
-                Dim m_LastId As Integer = CInt(SqlHelper.ExecuteScalar(m_CommandText, [GLOBAL].CONFIG.SystemConnectionString))
-                Return m_LastId
+                Return CInt(SqlHelper.ExecuteScalar(m_CommandText, [GLOBAL].CONFIG.SystemConnectionString))
             Else
                 Throw New Exception($"No se pudo recupera el nombre de la tabla para el libro {BookName}")
             End If

@@ -141,9 +141,7 @@ Partial Public Class CLS_XMLDalmeLinDelCarmenDAO
         ' The highest CODE in the mapped table, or 0 when the table is empty.
         elQuery.AppendLine(String.Format("SELECT ISNULL(MAX(CODE), 0) FROM {0} ", filterTable))
 
-        Dim laFila As Integer = SqlHelper.ExecuteScalar(elQuery.ToString, CONFIG.SystemConnectionString)
-
-        Return laFila
+        Return SqlHelper.ExecuteScalar(elQuery.ToString, CONFIG.SystemConnectionString)
       End If
 
     Catch ex As Exception

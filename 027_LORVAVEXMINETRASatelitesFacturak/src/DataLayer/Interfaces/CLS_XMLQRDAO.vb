@@ -378,8 +378,7 @@ Namespace DataLayer.Interfaces
 
                 ' The table name is wrapped in brackets so names with spaces or reserved words
                 ' still resolve.
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM [{0}]", TableHeader), [GLOBAL].CONFIG.SystemConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM [{0}]", TableHeader), [GLOBAL].CONFIG.SystemConnectionString)
 
             Catch ex As Exception
                 Dim msgError = String.Format("Error al procesar tabla de errores: {0}", ex.Message)

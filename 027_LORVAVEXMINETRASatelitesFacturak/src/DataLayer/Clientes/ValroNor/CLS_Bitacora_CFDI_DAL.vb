@@ -108,8 +108,7 @@ Namespace DataLayer.Clientes.ValroNor
                 ' Returns every row of the header table with all columns, with no filter or
                 ' ordering.
                 Dim strQuery As String = String.Format("SELECT * FROM {0}", HeaderTableName)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(strQuery, Me.ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(strQuery, Me.ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format(My.Resources.Errores.Error00017, ex.Message))
             End Try
@@ -122,8 +121,7 @@ Namespace DataLayer.Clientes.ValroNor
                 Dim strDate As String = String.Format("{0:0000}-{1:00}-{2:00}", pDate.Year, pDate.Month, pDate.Day)
                 Dim strValue As String = String.Format("'{0}%'", strDate)
                 Dim strQuery As String = String.Format("SELECT * FROM {0} WHERE CONVERT(VARCHAR(10), FECHAENVIO, 120) LIKE {1}", HeaderTableName, strValue)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(strQuery, Me.ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(strQuery, Me.ConnectionString)
             Catch ex As Exception
                 ' This reuses the Error00005 template that Insert also uses, so the message alone
                 ' does not tell which method failed.
@@ -140,8 +138,7 @@ Namespace DataLayer.Clientes.ValroNor
                 ' BETWEEN includes both ends. If pStartDate is later than pEndDate, the result is
                 ' empty. Only the date parts of both arguments are used.
                 Dim strQuery As String = String.Format("SELECT * FROM {0} WHERE FECHAENVIO BETWEEN {1} AND {2}", HeaderTableName, strStartDate, strEndDate)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(strQuery, Me.ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(strQuery, Me.ConnectionString)
             Catch ex As Exception
                 ' This reuses the Error00006 template that Update also uses.
                 Throw New Exception(String.Format(My.Resources.Errores.Error00006, ex.Message))
