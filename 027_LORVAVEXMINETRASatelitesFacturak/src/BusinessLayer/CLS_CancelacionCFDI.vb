@@ -1759,7 +1759,7 @@ Public Class CLS_CancelacionCFDI
     Public Function EnviarAcuse(ComprobanteInfo As CLS_ComprobanteInfo) As String
         Try
             If ComprobanteInfo IsNot Nothing AndAlso ComprobanteInfo.Id > 0 Then
-                Dim AcuseCancelado As String = CStr(If(IsDBNull(ComprobanteInfo.AcuseCancelado), String.Empty, ComprobanteInfo.AcuseCancelado))
+                Dim AcuseCancelado As String = If(IsDBNull(ComprobanteInfo.AcuseCancelado), String.Empty, ComprobanteInfo.AcuseCancelado)
                 ' Visual Basic compares Nothing as equal to String.Empty, so an acuse that is
                 ' Nothing also takes the not-yet-cancelled branch and no mail is sent.
                 If AcuseCancelado <> String.Empty Then

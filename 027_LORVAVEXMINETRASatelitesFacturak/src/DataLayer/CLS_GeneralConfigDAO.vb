@@ -55,7 +55,7 @@ Namespace DataLayer
                         ' Now.Year is the year on the local clock. The regime column is added only
                         ' when that year is 2012 or later; otherwise it is left out of the insert.
                         If Now.Year >= 2012 Then
-                            fieldsvalues.Add(New CLS_FieldValues(CNT_REGIMENFISCAL, CType(.RegimenFiscal, String)))
+                            fieldsvalues.Add(New CLS_FieldValues(CNT_REGIMENFISCAL, .RegimenFiscal))
                         End If
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEXMLFORWEBSERVICE, CType(IIf(.ValidateXMLforWebService, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_CXCCONTABILIZAAUTOMATICA, CType(IIf(.CxCContabilizaAutomatica, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
@@ -85,20 +85,20 @@ Namespace DataLayer
                         fieldsvalues.Add(New CLS_FieldValues(CNT_PROJECTHISTORY, CType(.IdProjectHistorial, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KeepNameAfterImport, CType(.ConservaNombreOriginal, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_SendMail2CC, CType(.SeEnviaCC, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSInternaXML, CType(.ValInterna, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSInternaXML, .ValInterna))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDARSOLOENSAT, CType(.ValidarSoloEnSAT, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IDSINFPROJECT, CType(.IdSINFProject, String)))
                         ' This is the only field here with an explicit Cadena tag; other text
                         ' fields are passed without a type.
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, CType(.CuentaPagoDefault, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Cadena))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSLISTAS, CType(.ValListas, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, .CuentaPagoDefault, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Cadena))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSLISTAS, .ValListas))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_FeedBackProcess, CType(.FeedBackProcess, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIE_NC_DE_ANTICIPOS, CType(.SerieNCAnticipo, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIE_NC_DE_ANTICIPOS, .SerieNCAnticipo))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_APPENDTAXALWAYS, CType(.AppendTaxAlways, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_SAVEGENERICPDF, CType(IIf(.GenericPDF, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIEPAGDEFAULT, CType(.SeriePAGDefault, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIEPAGDEFAULT, .SeriePAGDefault, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_TIPO_PAGO_CLIENTES, CType(.TipoPagoClientes, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CORREOS_PAGO, CType(.CorreosPago, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CORREOS_PAGO, .CorreosPago))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI_CONSULTAS, CType(.PSECFDIconsultas, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                     End With
                     ' m_BookName and ConnectionString are not declared in this class. They come
@@ -154,7 +154,7 @@ Namespace DataLayer
                         ' Same clock rule as in Insert: the regime is written only when the local
                         ' year is 2012 or later.
                         If Now.Year >= 2012 Then
-                            fieldsvalues.Add(New CLS_FieldValues(CNT_REGIMENFISCAL, CType(.RegimenFiscal, String)))
+                            fieldsvalues.Add(New CLS_FieldValues(CNT_REGIMENFISCAL, .RegimenFiscal))
                         End If
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDATEXMLFORWEBSERVICE, CType(IIf(.ValidateXMLforWebService, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_CXCCONTABILIZAAUTOMATICA, CType(IIf(.CxCContabilizaAutomatica, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
@@ -181,18 +181,18 @@ Namespace DataLayer
                         fieldsvalues.Add(New CLS_FieldValues(CNT_PROJECTHISTORY, CType(.IdProjectHistorial, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_KeepNameAfterImport, CType(.ConservaNombreOriginal, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_SendMail2CC, CType(.SeEnviaCC, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSInternaXML, CType(.ValInterna, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSInternaXML, .ValInterna))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_VALIDARSOLOENSAT, CType(.ValidarSoloEnSAT, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_IDSINFPROJECT, CType(.IdSINFProject, String)))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, CType(.CuentaPagoDefault, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Cadena))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSLISTAS, CType(.ValListas, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CUENTA_PAGO_DEFAULT, .CuentaPagoDefault, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Cadena))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_VSLISTAS, .ValListas))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_FeedBackProcess, CType(.FeedBackProcess, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIE_NC_DE_ANTICIPOS, CType(.SerieNCAnticipo, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIE_NC_DE_ANTICIPOS, .SerieNCAnticipo))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_APPENDTAXALWAYS, CType(.AppendTaxAlways, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Tres_Estados))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_SAVEGENERICPDF, CType(IIf(.GenericPDF, 1, 0), String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIEPAGDEFAULT, CType(.SeriePAGDefault, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_SERIEPAGDEFAULT, .SeriePAGDefault))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_TIPO_PAGO_CLIENTES, CType(.TipoPagoClientes, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
-                        fieldsvalues.Add(New CLS_FieldValues(CNT_CORREOS_PAGO, CType(.CorreosPago, String)))
+                        fieldsvalues.Add(New CLS_FieldValues(CNT_CORREOS_PAGO, .CorreosPago))
                         fieldsvalues.Add(New CLS_FieldValues(CNT_PSECFDI_CONSULTAS, CType(.PSECFDIconsultas, String), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Entero))
                         ' The fourth argument here is the record Id, where Insert passes
                         ' ConnectionString at that position.

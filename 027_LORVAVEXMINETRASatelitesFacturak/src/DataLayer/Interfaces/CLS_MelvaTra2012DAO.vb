@@ -39,7 +39,7 @@ Namespace DataLayer.Interfaces
                             Try
                                 ' Only files whose extension is ".in", ignoring case, are parsed
                                 ' and moved. Any other file is left in place.
-                                If String.Compare(CStr(fi.Extension), ".in", True) = 0 Then
+                                If String.Compare(fi.Extension, ".in", True) = 0 Then
                                     Dim facturakFileName As String = fi.FullName
 
                                     'Validar si el archivo existe

@@ -578,18 +578,18 @@ Namespace DataLayer.Interfaces
                         ' This backs out VAT and ISH together. At TasaIva 16 and ISHPorciento 3,
                         ' Importe 119 becomes 100, IvaImporte becomes 16 and the invoice ISH grows
                         ' by 3.
-                        ArticuloInfo.Importe = ArticuloInfo.Importe / (1 + CDec(Factura.TasaIva / 100) + CDec(Factura.ISHPorciento / 100))
+                        ArticuloInfo.Importe = ArticuloInfo.Importe / (1 + (Factura.TasaIva / 100) + (Factura.ISHPorciento / 100))
                         ArticuloInfo.IvaPorciento = Factura.TasaIva
-                        ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
-                        Factura.ISHImporte += ArticuloInfo.Importe * CDec(Factura.ISHPorciento / 100)
+                        ArticuloInfo.IvaImporte = ArticuloInfo.Importe * (ArticuloInfo.IvaPorciento / 100)
+                        Factura.ISHImporte += ArticuloInfo.Importe * (Factura.ISHPorciento / 100)
                         Return False
                     Else
                         ' Here Importe is already net. At 16 % and 3 %, Importe 100 gets
                         ' IvaImporte 16 and the invoice ISH grows by 3.
                         ArticuloInfo.Importe = ArticuloInfo.Importe
                         ArticuloInfo.IvaPorciento = Factura.TasaIva
-                        ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
-                        Factura.ISHImporte += ArticuloInfo.Importe * CDec(Factura.ISHPorciento / 100)
+                        ArticuloInfo.IvaImporte = ArticuloInfo.Importe * (ArticuloInfo.IvaPorciento / 100)
+                        Factura.ISHImporte += ArticuloInfo.Importe * (Factura.ISHPorciento / 100)
                         Return False
                     End If
                 ElseIf ArticuloInfo.ExtraNumerico1 <> 0 AndAlso ArticuloInfo.ExtraNumerico2 <> 0 Then
@@ -601,9 +601,9 @@ Namespace DataLayer.Interfaces
                     Return False
                 Else
                     ' At TasaIva 16, Importe 116 becomes 100 with IvaImporte 16.
-                    ArticuloInfo.Importe = ArticuloInfo.Importe / (1 + CDec(Factura.TasaIva / 100))
+                    ArticuloInfo.Importe = ArticuloInfo.Importe / (1 + (Factura.TasaIva / 100))
                     ArticuloInfo.IvaPorciento = Factura.TasaIva
-                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
+                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * (ArticuloInfo.IvaPorciento / 100)
                     Return False
                 End If
             Catch ex As Exception
@@ -628,19 +628,19 @@ Namespace DataLayer.Interfaces
                 ElseIf InStr(ArticuloInfo.Codigo.Trim, "1PON LA PROPINA QUE USTED D", CompareMethod.Binary) > 0 OrElse ArticuloInfo.Observaciones6.Trim = "Servicio" Then
                     ArticuloInfo.Importe = ArticuloInfo.Importe
                     ArticuloInfo.IvaPorciento = Factura.TasaIva
-                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
-                    Factura.ISHImporte += ArticuloInfo.Importe * CDec(Factura.ISHPorciento / 100)
+                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * (ArticuloInfo.IvaPorciento / 100)
+                    Factura.ISHImporte += ArticuloInfo.Importe * (Factura.ISHPorciento / 100)
                     Return False
                 ElseIf InStr(ArticuloInfo.Codigo.Trim, "0431", CompareMethod.Binary) > 0 Then
                     ArticuloInfo.Importe = ArticuloInfo.Importe
                     ArticuloInfo.IvaPorciento = Factura.TasaIva
-                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
+                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * (ArticuloInfo.IvaPorciento / 100)
                     ArticuloInfo.ExtraNumerico10 = 1
                     Return False
                 Else
-                    ArticuloInfo.Importe = ArticuloInfo.Importe / (1 + CDec(Factura.TasaIva / 100))
+                    ArticuloInfo.Importe = ArticuloInfo.Importe / (1 + (Factura.TasaIva / 100))
                     ArticuloInfo.IvaPorciento = Factura.TasaIva
-                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * CDec(ArticuloInfo.IvaPorciento / 100)
+                    ArticuloInfo.IvaImporte = ArticuloInfo.Importe * (ArticuloInfo.IvaPorciento / 100)
                     ArticuloInfo.ExtraNumerico10 = 1
                     Return False
                 End If
