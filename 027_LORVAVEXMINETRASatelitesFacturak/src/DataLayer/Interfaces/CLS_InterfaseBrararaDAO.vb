@@ -68,7 +68,7 @@ Partial Public Class CLS_InterfaseBrararaDAO
                                                     ' Detail lines are matched by the header's
                                                     ' Identificador, not by Nmero. CInt throws if
                                                     ' Identificador is null or not numeric.
-                                                    Dim m_DataTableDetalle As DataTable = MSAccess.ExecuteDataTable(m_PatchCommand, CStr(GetDocumentDetailQuery(CInt(m_DataRowHeder("Identificador")))), Nothing, Nothing)
+                                                    Dim m_DataTableDetalle As DataTable = MSAccess.ExecuteDataTable(m_PatchCommand, GetDocumentDetailQuery(CInt(m_DataRowHeder("Identificador"))), Nothing, Nothing)
                                                     If Not m_DataTableDetalle Is Nothing Then
                                                         ' A document with no detail lines is neither
                                                         ' inserted nor recorded in the saved folio.
