@@ -17,7 +17,7 @@ Namespace BusinessLayer
         Private Const _PRG_NAME_ As String = "PRG_NAME_"
         'Miembros privados
         Private WithEvents dr As New CLS_FileSystemWatcherBAL
-        Private b As CLS_ConfiguracionInfo
+        Private m_ConfiguracionInfo As CLS_ConfiguracionInfo
         Private inputDir As String
         Private outputDir As String
 
@@ -90,10 +90,10 @@ Namespace BusinessLayer
                 METHOD_NAME = "Iniciando proceso"
                 METHOD_NAME = "Iniciando carga de configuracion"
                 configurador = New CLS_ConfiguracionBAL()
-                b = configurador.LoadConfiguracionInterfase()
+                m_ConfiguracionInfo = configurador.LoadConfiguracionInterfase()
                 METHOD_NAME = "Preparando Watch"
-                inputDir = b.InputDirectory
-                outputDir = b.OutputDirectory
+                inputDir = m_ConfiguracionInfo.InputDirectory
+                outputDir = m_ConfiguracionInfo.OutputDirectory
                 myConnectionString = [GLOBAL].CONFIG.SystemConnectionString
 
                 METHOD_NAME = "Verificando valores"
