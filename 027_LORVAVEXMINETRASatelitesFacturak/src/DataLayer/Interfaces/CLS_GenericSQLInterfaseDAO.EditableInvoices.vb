@@ -54,7 +54,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     Dim dtGenericSql = SqlHelper.ExecuteDatatable(strSql.ToString, ConnectionString)
                     If Not dtGenericSql Is Nothing Then
                         If dtGenericSql.Rows.Count > 0 Then
-                            SQLOperation = critericiaPopulate(dtGenericSql.Rows(0))
+                            SQLOperation = PopulateGenericOperationInfo(dtGenericSql.Rows(0))
                             ' The raw header and detail tables are kept as copies alongside the
                             ' mapped fields.
                             SQLOperation.dtFacturaEncabezado = dtGenericSql.Copy

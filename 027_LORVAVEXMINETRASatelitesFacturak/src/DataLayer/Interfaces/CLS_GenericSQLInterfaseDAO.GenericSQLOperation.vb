@@ -48,7 +48,7 @@ Namespace DataLayer.Interfaces
 
                         If dtEncabezado IsNot Nothing Then
                             If dtEncabezado.Rows.Count > 0 Then
-                                Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = critericiaPopulate(dtEncabezado.Rows(0))
+                                Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = PopulateGenericOperationInfo(dtEncabezado.Rows(0))
                                 ' The With block above still refers to the caller's object,
                                 ' because With evaluates its target once. Code below this line
                                 ' uses the SQLOperation variable by name, so it writes to the
@@ -417,7 +417,7 @@ Namespace DataLayer.Interfaces
 
                 If dtEncabezado IsNot Nothing Then
                     If dtEncabezado.Rows.Count > 0 Then
-                        Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = critericiaPopulate(dtEncabezado.Rows(0))
+                        Dim oSalesHeaderInfo As Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo = PopulateGenericOperationInfo(dtEncabezado.Rows(0))
                         oGenericInfo = oSalesHeaderInfo
                         oGenericInfo.dtFacturaEncabezado = dtEncabezado.Copy
 

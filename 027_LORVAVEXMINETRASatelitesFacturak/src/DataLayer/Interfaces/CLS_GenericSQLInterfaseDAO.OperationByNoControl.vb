@@ -31,7 +31,7 @@ Namespace DataLayer.Interfaces
                     If tableOrdenVenta.Rows.Count > 0 Then
                         'pasa la cabecera de la o.v
 
-                        operacion = Me.critericiaPopulate(tableOrdenVenta.Rows(0))
+                        operacion = Me.PopulateGenericOperationInfo(tableOrdenVenta.Rows(0))
                         ' The copy keeps the header table, because tableOrdenVenta is reused below
                         ' for the detail rows.
                         operacion.dtFacturaEncabezado = tableOrdenVenta.Copy()
@@ -98,7 +98,7 @@ Namespace DataLayer.Interfaces
                     If tableOrdenVenta.Rows.Count > 0 Then
                         'pasa la cabecera de la o.v
 
-                        operacion = Me.critericiaPopulate(tableOrdenVenta.Rows(0))
+                        operacion = Me.PopulateGenericOperationInfo(tableOrdenVenta.Rows(0))
 
                         '#Recupera los articulos de las facturacion
                         Dim strQueryDetalle As New StringBuilder

@@ -40,7 +40,7 @@ Namespace DataLayer.Interfaces
         ''' </summary>
         ''' <param name="datarow">Una fila de datos</param>
         ''' <returns>Un objeto de tipo CLS_InterfaseGenericOperationInfo</returns>
-        Private Function critericiaPopulate(ByVal datarow As System.Data.DataRow) As CLS_InterfaseGenericOperationInfo
+        Private Function PopulateGenericOperationInfo(ByVal datarow As System.Data.DataRow) As CLS_InterfaseGenericOperationInfo
             ' Every failure, including the null-row case below, is rethrown as a plain
             ' System.Exception whose message carries only the inner message text. The original
             ' exception type is not kept, so callers cannot tell a missing column from a bad
