@@ -446,44 +446,44 @@ Public Class ProgressBarFenreVik
             End Try
         End If
     End Sub
-    Private Sub setLblTime(ByVal text1 As String)
-        lblTime.Text = text1
+    Private Sub setLblTime(ByVal value As String)
+        lblTime.Text = value
     End Sub
-    Private Sub setLblMensaje(ByVal text1 As String)
-        lblMensaje.Text = text1
+    Private Sub setLblMensaje(ByVal value As String)
+        lblMensaje.Text = value
     End Sub
 
-    Private Sub setPgbActValue(ByVal val1 As Integer)
-        pgbActualiza.Value = val1
+    Private Sub setPgbActValue(ByVal value As Integer)
+        pgbActualiza.Value = value
     End Sub
     ''' <summary>
     ''' These wrappers marshal to the UI thread with Invoke. Invoke blocks the calling thread until
     ''' the UI thread has run the delegate.
     ''' </summary>
-    Private Sub setLblTimeOrg(ByVal text1 As String)
+    Private Sub setLblTimeOrg(ByVal value As String)
         If lblTime.InvokeRequired Then
             Dim d As New SetTextCallback(AddressOf setLblTime)
-            Me.Invoke(d, New Object() {text1})
+            Me.Invoke(d, New Object() {value})
         Else
-            setLblTime(text1)
+            setLblTime(value)
         End If
 
     End Sub
-    Private Sub setLblMensajeOrg(ByVal text1 As String)
+    Private Sub setLblMensajeOrg(ByVal value As String)
         If lblMensaje.InvokeRequired Then
             Dim d As New SetTextCallback(AddressOf setLblMensaje)
-            Me.Invoke(d, New Object() {text1})
+            Me.Invoke(d, New Object() {value})
         Else
-            setLblMensaje(text1)
+            setLblMensaje(value)
         End If
 
     End Sub
-    Private Sub setPgbActValueOrg(ByVal val1 As Integer)
+    Private Sub setPgbActValueOrg(ByVal value As Integer)
         If pgbActualiza.InvokeRequired Then
             Dim d As New SetTextCallback2(AddressOf setPgbActValue)
-            Me.Invoke(d, New Object() {val1})
+            Me.Invoke(d, New Object() {value})
         Else
-            setPgbActValue(val1)
+            setPgbActValue(value)
         End If
 
     End Sub

@@ -177,45 +177,45 @@ Partial Public Class frmProgressBar
     End Sub
 
 #Region " Setup a local text value "
-    Private Sub setLblTime(ByVal [text1] As String)
-        Me.lblTime.Text = [text1]
+    Private Sub setLblTime(ByVal value As String)
+        Me.lblTime.Text = value
     End Sub
-    Private Sub setLblMensaje(ByVal [text1] As String)
-        Me.lblMensaje.Text = [text1]
+    Private Sub setLblMensaje(ByVal value As String)
+        Me.lblMensaje.Text = value
     End Sub
-    Private Sub setPgbActValue(ByVal [val1] As Integer)
-        Me.pgbActualiza.Value = [val1]
+    Private Sub setPgbActValue(ByVal value As Integer)
+        Me.pgbActualiza.Value = value
     End Sub
 #End Region
 
 #Region " Setup a cross-thread call "
-    Private Sub setLblTimeOrg(ByVal [text1] As String)
+    Private Sub setLblTimeOrg(ByVal value As String)
         ' InvokeRequired required compares the thread ID of the
         ' calling thread to the thread ID of the creating thread.
         ' If these threads are different, it returns true.
         If Me.lblTime.InvokeRequired Then
             Dim s As New SetTextCallback(AddressOf setLblTime)
             ' Invoke blocks this worker until the UI thread has applied the text.
-            Me.Invoke(s, New Object() {[text1]})
+            Me.Invoke(s, New Object() {value})
         Else
-            Call setLblTime([text1])
+            Call setLblTime(value)
         End If
     End Sub
-    Private Sub setLblMensajeOrg(ByVal [text1] As String)
+    Private Sub setLblMensajeOrg(ByVal value As String)
         If Me.lblMensaje.InvokeRequired Then
             Dim s As New SetTextCallback(AddressOf setLblMensaje)
-            Me.Invoke(s, New Object() {[text1]})
+            Me.Invoke(s, New Object() {value})
         Else
-            Call setLblMensaje([text1])
+            Call setLblMensaje(value)
         End If
     End Sub
     Delegate Sub SetTextCallback2(ByVal [val1] As Integer)
-    Private Sub setPgbActValueOrg(ByVal [val1] As Integer)
+    Private Sub setPgbActValueOrg(ByVal value As Integer)
         If Me.pgbActualiza.InvokeRequired Then
             Dim s As New SetTextCallback2(AddressOf setPgbActValue)
-            Me.Invoke(s, New Object() {[val1]})
+            Me.Invoke(s, New Object() {value})
         Else
-            Call setPgbActValue([val1])
+            Call setPgbActValue(value)
         End If
     End Sub
 
