@@ -54,7 +54,7 @@ Partial Public NotInheritable Class BookExportForm
                                                          String.Empty, DataViewRowState.CurrentRows)
                 'Aunque no esta validado deberia de haber un bookid si se encontro el libro
                 If Not Rows Is Nothing AndAlso Rows.Length > 0 Then
-                    Me.TarBookCBK.EditValue = Rows(0)("LibroID").ToString().ToString()
+                    Me.TarBookCBK.EditValue = Rows(0)("LibroID").ToString()
 
                     ' The working table is emptied before the reload, and new rows then take TarID
                     ' = IdLibro by default.

@@ -12,8 +12,7 @@ Partial Public NotInheritable Class BookExportForm
       Dim oCLS_IoXMLBAL As New Core.BusinessLayer.CLS_IoXMLBAL
       ' TryCast gives Nothing rather than throwing when the grid's DataSource is not a DataTable,
       ' so the lookup may receive no table.
-      Dim rowInfoDatosEmpresaCliente As DataRow = oCLS_IoXMLBAL.GetXmlFileInfo(oCLS_GeneralConfigInfo.TipoFecha, valor, tipoBusquedaNombre, TryCast(Me.grdList.DataSource, DataTable), oCLS_BitacoraInfo, False)
-      Return rowInfoDatosEmpresaCliente
+      Return oCLS_IoXMLBAL.GetXmlFileInfo(oCLS_GeneralConfigInfo.TipoFecha, valor, tipoBusquedaNombre, TryCast(Me.grdList.DataSource, DataTable), oCLS_BitacoraInfo, False)
 
   End Function
 

@@ -275,7 +275,7 @@ Partial Public Class BulkXmlImportForm
                         ' text.
                         Dim SelectedRows() As DataRow = Source.Select(String.Format("NUM_DOC = {0}", Sucursal), "", DataViewRowState.CurrentRows)
                         If Not SelectedRows Is Nothing AndAlso 0 < SelectedRows.Length Then
-                            Me.ImportXmlPathButtonEdit.EditValue = SelectedRows(0).Item("ImportFilePath").ToString().ToString()
+                            Me.ImportXmlPathButtonEdit.EditValue = SelectedRows(0).Item("ImportFilePath").ToString()
                             Dim ValidatedFilesGridTable As DataTable = Me.ValidatedFilesGridControl.DataSource
                             ' The previous results are cleared first, so the grid only shows the
                             ' files of the branch just picked.

@@ -10,8 +10,7 @@ Partial Public Class BulkXmlImportForm
         Dim lBAL As New CLS_IoXMLBAL
         ' TryCast gives Nothing instead of throwing when the grid is not bound to a DataTable;
         ' BitacoraInfo is passed on ByRef, so the caller's log object may be replaced.
-        Dim lDR As DataRow = lBAL.GetXmlFileInfo(GeneralConfigInfo.TipoFecha, FilePath, ErrorPath, TryCast(ValidatedFilesGridControl.DataSource, DataTable), BitacoraInfo, False)
-        Return lDR
+        Return lBAL.GetXmlFileInfo(GeneralConfigInfo.TipoFecha, FilePath, ErrorPath, TryCast(ValidatedFilesGridControl.DataSource, DataTable), BitacoraInfo, False)
     End Function
 
     Public Sub ValidarDocumentosBULK(dt As DataTable)
