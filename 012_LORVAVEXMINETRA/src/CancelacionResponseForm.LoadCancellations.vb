@@ -395,7 +395,6 @@ Partial Public NotInheritable Class CancelacionResponseForm
     End Sub
 
     Private Function GetProjectIdByRfc(rfc As String) As Integer
-        Dim result As Integer = _cancelConfig.ProjectsConfig.Find(Function(obj) obj.RFC = rfc).ProjectId
-        Return result
+        Return _cancelConfig.ProjectsConfig.Find(Function(obj) obj.RFC = rfc).ProjectId
     End Function
 End Class

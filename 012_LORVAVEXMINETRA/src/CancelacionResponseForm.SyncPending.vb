@@ -141,8 +141,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
 
     Private Function LoadLastVerify() As String
         Try
-            Dim lastDate As String = New CLS_FacturasCancelacion_BAL().GetLastVerify()
-            Return lastDate
+            Return New CLS_FacturasCancelacion_BAL().GetLastVerify()
         Catch ex As Exception
             ' Only the message of the original error is kept.
             Throw New Exception("Hubo un error al obtener la fecha. DETALLES :" & ex.Message)

@@ -396,8 +396,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
 
     Private Function GetLastVerification() As String
         Try
-            Dim lastVerify As String = New CLS_FacturasCancelacion_BAL().GetLastVerify()
-            Return lastVerify
+            Return New CLS_FacturasCancelacion_BAL().GetLastVerify()
         Catch ex As Exception
             ' The inner message is appended with no separator.
             Throw New Exception("Ocurrió un error al obtener la última verificación." + ex.Message)

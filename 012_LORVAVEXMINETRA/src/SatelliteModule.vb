@@ -561,8 +561,7 @@ Friend Module SatelliteModule
             End If
             ' Values are placed inside the quotes as they are. Any quote inside UUID appears
             ' unchanged in the output.
-            Dim p3 As String = String.Format("'{0}','{1}','{2}','{3}','{4}'", strValidPROCNASAProjects, UUID, Serie_Id, CInt(OriginApp), TryAnother)
-            Return p3
+            Return String.Format("'{0}','{1}','{2}','{3}','{4}'", strValidPROCNASAProjects, UUID, Serie_Id, CInt(OriginApp), TryAnother)
         Catch ex As Exception
             Throw New Exception(String.Format("Error al tratar de ver el comprobante: {0}", ex.Message))
         End Try
