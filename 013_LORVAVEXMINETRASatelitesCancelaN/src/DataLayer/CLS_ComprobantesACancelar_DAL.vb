@@ -116,8 +116,7 @@ Namespace DataLayer
                 If Not String.IsNullOrWhiteSpace(_Libro) Then
                     ' If the scalar comes back as Nothing, CInt turns it into 0, so 0 also means
                     ' that no record has this UUID.
-                    Dim Result As Integer = CInt(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("SELECT ID FROM {0} WHERE {1} = '{2}'", _Libro, "UUID", If(UUID, String.Empty).Replace("'", "''")), Me.ConnectionString))
-                    Return Result
+                    Return CInt(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(String.Format("SELECT ID FROM {0} WHERE {1} = '{2}'", _Libro, "UUID", If(UUID, String.Empty).Replace("'", "''")), Me.ConnectionString))
                 Else
                     Throw New Exception(String.Format("No existe el libro {0} para almacenar los datos", BookName))
                 End If

@@ -56,8 +56,7 @@ Namespace DataLayer
                 If dt IsNot Nothing Then
                     If dt.Rows.Count > 0 Then
                         ' Only the first row is used when several match.
-                        Dim obj As CLS_WebServiceConfig_Info = CreateInstance(dt.Rows(0))
-                        Return obj
+                        Return CreateInstance(dt.Rows(0))
                     End If
                 End If
 
@@ -96,8 +95,7 @@ Namespace DataLayer
                 End Using
                 If dt IsNot Nothing Then
                     If dt.Rows.Count > 0 Then
-                        Dim obj As CLS_WebServiceConfig_Info = CreateInstance(dt.Rows(0))
-                        Return obj
+                        Return CreateInstance(dt.Rows(0))
                     End If
                 End If
 
