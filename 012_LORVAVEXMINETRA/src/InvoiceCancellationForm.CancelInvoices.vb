@@ -23,7 +23,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     ''' from other guarded handlers while this runs. The Finally block turns it back on, including
     ''' after the early Returns.
     ''' </summary>
-    Private Sub CancelSelectedInvoices(ByVal a As Object, ByVal b As ItemClickEventArgs)
+    Private Sub CancelSelectedInvoices(ByVal sender As Object, ByVal e As ItemClickEventArgs)
         If Me.bEnableEvents Then
             Dim SplashScreenManager1 As SplashScreenManager
             Me.bEnableEvents = False
@@ -117,7 +117,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     ''' CancelSelectedInvoices, the wait form is shown before validation, so each early exit has to
     ''' close it before its MessageBox.
     ''' </summary>
-    Private Sub PreviewSelectedInvoice(ByVal a As Object, ByVal b As ItemClickEventArgs)
+    Private Sub PreviewSelectedInvoice(ByVal sender As Object, ByVal e As ItemClickEventArgs)
         If Me.bEnableEvents Then
             Dim SplashScreenManager1 As SplashScreenManager
             Me.bEnableEvents = False
@@ -204,7 +204,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
     ''' Same flow as PreviewSelectedInvoice, except the XML comes from GetCancelledAcknowledgement
     ''' instead of the invoice itself.
     ''' </summary>
-    Private Sub PreviewSelectedCancellation(ByVal a As Object, ByVal b As ItemClickEventArgs)
+    Private Sub PreviewSelectedCancellation(ByVal sender As Object, ByVal e As ItemClickEventArgs)
         If Me.bEnableEvents Then
             Dim SplashScreenManager1 As SplashScreenManager
             Me.bEnableEvents = False

@@ -24,22 +24,22 @@ Friend Module SatelliteModule
     ''' Runs the form only when no other process holds a mutex with the same name. Otherwise it
     ''' shows a message and returns without running the form.
     ''' </summary>
-    Public Sub RunSingleInstance(ByVal a As Form)
+    Public Sub RunSingleInstance(ByVal formToRun As Form)
         Try
             Dim CurrentProcess As Process = Process.GetCurrentProcess()
             Dim myappname As String = CurrentProcess.ProcessName
             ' The name combines project code, process name and form name. Example: project 12,
             ' process "eFac", form "frmView" gives "12-eFac-frmView". The same form can therefore
             ' run once per project and process name.
-            Dim appname As String = String.Format("{0}-{1}-{2}", LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode.ToString(), myappname, a.Name)
+            Dim appname As String = String.Format("{0}-{1}-{2}", LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode.ToString(), myappname, formToRun.Name)
             Dim createdNew As Boolean = True
             ' The mutex is owned from creation and released only when Using ends, after
             ' Application.Run returns. The name stays taken for as long as the form is open.
             Using obj As New Mutex(True, appname, createdNew)
                 If createdNew Then
-                    Application.Run(a)
+                    Application.Run(formToRun)
                 Else
-                    MessageBox.Show(String.Format("No puede cargarse más de 1 instancia del formulario {0}.{1}", a.Name, a.Text), "eFacturas", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show(String.Format("No puede cargarse más de 1 instancia del formulario {0}.{1}", formToRun.Name, formToRun.Text), "eFacturas", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             End Using
         Catch ex As Exception
