@@ -356,7 +356,7 @@ Public Class ProgressBarFenreVik
                     ' Procesados is the number of rows. With no rows, all three are 0.
                     If dta.Rows.Count > 0 Then
                         nFound = CInt(dta.Rows(0).Item("Encontrados"))
-                        nTotal = CInt(dta.Rows.Count)
+                        nTotal = dta.Rows.Count
                         nFoundDuplicateRFC = CInt(dta.Rows(0).Item("EncontradosRFC"))
                     Else
                         nFound = 0
