@@ -298,7 +298,7 @@ Public Class ProgressBarFenreVik
                         txtCommand.AppendLine(String.Format("IF OBJECT_ID (N'dbo.[{0}]', N'U') IS NOT NULL  BEGIN", m_Tabla.Replace("]", "]]").Replace("'", "''")))
                         txtCommand.AppendLine(String.Format("DROP TABLE [{0}]", m_Tabla.Replace("]", "]]")))
                         txtCommand.AppendLine("END")
-                        ErrorP = objCLS_gMaestraBAL.ImportarFenreVikGuardata(CInt(m_FHAINI), CInt(m_FHAFIN),
+                        ErrorP = objCLS_gMaestraBAL.ImportarFenreVikGuardata(m_FHAINI, m_FHAFIN,
                                                                             ConfInfo.Servidor, ConfInfo.Protocolo, ConfInfo.Puerto, ConfInfo.Service_Name, ConfInfo.DataBase, ConfInfo.USR, ConfInfo.Password,
                                                                             ConfInfo.Origen, ConfInfo.Paquete, ConfInfo.Funcion, ConfInfo.Procedimiento, Me.m_MultiEmpresa, ConfInfo.LicenciaM, ConfInfo.Id_Proyecto, cnxString, m_Tabla, objCLS_CompaniaInfo.Rfc)
                         ' An empty or Nothing error string counts as success.
@@ -320,7 +320,7 @@ Public Class ProgressBarFenreVik
                         txtCommand.AppendLine(String.Format("IF OBJECT_ID (N'dbo.[{0}]', N'U') IS NOT NULL  BEGIN", m_Tabla.Replace("]", "]]").Replace("'", "''")))
                         txtCommand.AppendLine(String.Format("DROP TABLE [{0}]", m_Tabla.Replace("]", "]]")))
                         txtCommand.AppendLine("END")
-                        ErrorA = objCLS_gMaestraBAL.ImportarFenreVikGuardata(CInt(m_FHAINI), CInt(m_FHAFIN),
+                        ErrorA = objCLS_gMaestraBAL.ImportarFenreVikGuardata(m_FHAINI, m_FHAFIN,
                                                                             ConfInfo.Servidor, ConfInfo.Protocolo, ConfInfo.Puerto, ConfInfo.Service_Name, ConfInfo.DataBase, ConfInfo.USR, ConfInfo.Password,
                                                                             ConfInfo.Origen, ConfInfo.Paquete, ConfInfo.Funcion, ConfInfo.Procedimiento, Me.m_MultiEmpresa, ConfInfo.LicenciaM, ConfInfo.Id_Proyecto, cnxString, m_Tabla, objCLS_CompaniaInfo.Rfc)
                         If String.IsNullOrEmpty(ErrorA) Then
@@ -337,7 +337,7 @@ Public Class ProgressBarFenreVik
                         txtCommand.AppendLine(String.Format("IF OBJECT_ID (N'dbo.[{0}]', N'U') IS NOT NULL  BEGIN", m_Tabla.Replace("]", "]]").Replace("'", "''")))
                         txtCommand.AppendLine(String.Format("DROP TABLE [{0}]", m_Tabla.Replace("]", "]]")))
                         txtCommand.AppendLine("END")
-                        ErrorC = objCLS_gMaestraBAL.ImportarFenreVikGuardata(CInt(m_FHAINI), CInt(m_FHAFIN),
+                        ErrorC = objCLS_gMaestraBAL.ImportarFenreVikGuardata(m_FHAINI, m_FHAFIN,
                                                                 ConfInfo.Servidor, ConfInfo.Protocolo, ConfInfo.Puerto, ConfInfo.Service_Name, ConfInfo.DataBase, ConfInfo.USR, ConfInfo.Password,
                                                                 ConfInfo.Origen, ConfInfo.Paquete, ConfInfo.Funcion, ConfInfo.Procedimiento, Me.m_MultiEmpresa, ConfInfo.LicenciaM, ConfInfo.Id_Proyecto, cnxString, m_Tabla, objCLS_CompaniaInfo.Rfc)
                         If String.IsNullOrEmpty(ErrorC) Then
