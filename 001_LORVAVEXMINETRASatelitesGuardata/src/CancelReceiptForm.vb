@@ -63,8 +63,7 @@ Public Class CancelReceiptForm
 
             ' Series and number are joined with no separator: series "A", number 123 gives
             ' "A123.html". The same invoice always overwrites the same file.
-            Dim file2 As String = System.IO.Path.Combine(LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory, String.Format("{0}{1}.html", Me.GetMaestraInfo().Serie, Me.GetMaestraInfo().Folio))
-            filePath = file2
+            filePath = System.IO.Path.Combine(LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.MOD_General.gSystemConfig.TempDirectory, String.Format("{0}{1}.html", Me.GetMaestraInfo().Serie, Me.GetMaestraInfo().Folio))
             stylesheet.Save(filePath)
             Me.ReceiptBrowser.Navigate(filePath)
 
