@@ -460,7 +460,7 @@ Namespace Forms
 
                 Dim gMaestraBAL1 = New CLS_gMaestraBAL()
                 Dim xDoc As New System.Xml.XmlDocument
-                Dim ds1 As New DataSet
+                Dim xmlDataSet As New DataSet
 
                 ' Throws if the stored XML is not well formed, before any status request is made.
                 xDoc.LoadXml(gMaestraInfo.XML)
@@ -473,11 +473,11 @@ Namespace Forms
                 nBal.RemoveComplementosNode(gComprobanteInfo)
 
                 Dim xmlSR As New System.IO.StringReader(gComprobanteInfo.CFDXML)
-                ds1.ReadXml(xmlSR)
+                xmlDataSet.ReadXml(xmlSR)
 
 
                 Dim dt As New DataTable
-                dt = ds1.Tables(0)
+                dt = xmlDataSet.Tables(0)
                 ' The total sent to the status query is taken from the first row of the first
                 ' table built from the stripped XML.
                 Dim total As Decimal = CDec(dt.Rows(0).Item("total").ToString())
