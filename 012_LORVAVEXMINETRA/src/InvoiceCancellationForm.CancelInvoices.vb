@@ -176,9 +176,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' The wait form is closed before ShowDialog so it does not cover the modal viewer.
                 If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
 
-                Dim f5 As New eFacturasWinForms.InvoiceXmlViewerForm(New CLS_ComprobanteInfo With {.CFDXML = strXML})
-                f5.StartPosition = FormStartPosition.CenterParent
-                f5.ShowDialog()
+                Dim xmlViewer As New eFacturasWinForms.InvoiceXmlViewerForm(New CLS_ComprobanteInfo With {.CFDXML = strXML})
+                xmlViewer.StartPosition = FormStartPosition.CenterParent
+                xmlViewer.ShowDialog()
 
 
             Catch ex As Exception
@@ -261,9 +261,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                 ' The wait form is closed before the modal viewer opens.
                 If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
 
-                Dim f5 As New eFacturasWinForms.InvoiceXmlViewerForm(New CLS_ComprobanteInfo With {.CFDXML = strXML})
-                f5.StartPosition = FormStartPosition.CenterParent
-                f5.ShowDialog()
+                Dim xmlViewer As New eFacturasWinForms.InvoiceXmlViewerForm(New CLS_ComprobanteInfo With {.CFDXML = strXML})
+                xmlViewer.StartPosition = FormStartPosition.CenterParent
+                xmlViewer.ShowDialog()
 
             Catch ex As Exception
                 If SplashScreenManager1.IsSplashFormVisible Then
