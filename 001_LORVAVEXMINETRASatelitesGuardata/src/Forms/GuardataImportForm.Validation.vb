@@ -294,17 +294,13 @@ Partial Public Class GuardataImportForm
     ''' "GuardataImportFormABCRecibosdeNómina".
     ''' </summary>
     Private Function GetNameLayout(ByVal Origen As String) As String
-        Dim Name As String = String.Empty
-        Name = String.Format("{0}{1}{2}", Me.Name, PROCNASA.GLOBAL.gUsuario.Iniciales, Origen.Replace(" ", ""))
-        Return Name
+        Return String.Format("{0}{1}{2}", Me.Name, PROCNASA.GLOBAL.gUsuario.Iniciales, Origen.Replace(" ", ""))
     End Function
 
     Private Function GetPathFileLayout(ByVal Origen As String) As String
-        Dim Name As String = String.Empty
         ' VB does not escape backslashes, so "\\Temp\\" stays doubled. For example: StartupPath +
         ' "\\Temp\\vGuardataImportFormABCClientes.xml".
-        Name = String.Format("{0}{1}v{2}{3}{4}.xml", Application.StartupPath, "\\Temp\\", Me.Name, PROCNASA.GLOBAL.gUsuario.Iniciales, Origen.Replace(" ", ""))
-        Return Name
+        Return String.Format("{0}{1}v{2}{3}{4}.xml", Application.StartupPath, "\\Temp\\", Me.Name, PROCNASA.GLOBAL.gUsuario.Iniciales, Origen.Replace(" ", ""))
     End Function
 
     ''' <summary>

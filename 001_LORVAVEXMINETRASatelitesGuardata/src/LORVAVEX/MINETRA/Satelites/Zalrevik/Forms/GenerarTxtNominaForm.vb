@@ -258,15 +258,13 @@ Public Class GenerarTxtNominaForm
     ''' or Version column throws, and the caller's catch then skips the file.
     ''' </summary>
     Private Function GetVersionComprobante(ByVal XML As String) As String
-        Dim v_version As String = String.Empty
         Dim ds As DataSet
         ds = New DataSet
         Dim oReader As New XmlTextReader(New StringReader(XML))
         ' A document that contains a DTD throws here instead of having its entities processed.
         oReader.DtdProcessing = DtdProcessing.Prohibit
         ds.ReadXml(oReader)
-        v_version = ds.Tables("Comprobante").Rows(0)("Version").ToString()
-        Return v_version
+        Return ds.Tables("Comprobante").Rows(0)("Version").ToString()
     End Function
 End Class
 End Namespace
