@@ -187,11 +187,8 @@ Partial Public NotInheritable Class CancellationForm
     Private Function ReadLastVerify() As String
         Try
             Dim gf_FacturasCancelacion_BAL As New CLS_FacturasCancelacion_BAL
-            Dim gv_LastVerify As String
 
-            gv_LastVerify = gf_FacturasCancelacion_BAL.GetLastVerify()
-
-            Return gv_LastVerify
+            Return gf_FacturasCancelacion_BAL.GetLastVerify()
 
         Catch ex As Exception
             Throw New Exception("Error al obtener la fecha de la última verificación: " & ex.Message)
