@@ -714,7 +714,7 @@ Partial Public Class CLS_Cancelacion_BAL
             Dim _cancelacionCFDI As CLS_CancelacionConfig_Info = LoadXMLConfig()
             Dim RFCGroup = dt.AsEnumerable().GroupBy(Function(x) x.Field(Of String)(Literales.RFCEmisor))
 
-            Dim dx As Integer = 0
+            Dim rowIndex As Integer = 0
             For Each Rfc In RFCGroup
                 Dim SolicitudesAProcesar As New List(Of CLS_FacturasCancelacion_Info)
                 Dim _Cancelaciones_BAL As New CLS_Cancelacion_BAL
@@ -747,13 +747,13 @@ Partial Public Class CLS_Cancelacion_BAL
                         Dim Mensaje As String = ReponderSolicitud(CallBack, _Cancelaciones_Info, AceptacionSolicitudes, CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, CStr(Factura(Literales.MotivoDecline)), False)
                         If String.IsNullOrWhiteSpace(Mensaje) Then SolicitudesAProcesar.Add(_Cancelaciones_Info)
                         NotificarResumenCancelacionResponsables(CStr(Factura(Literales.EmailEmisor)), {Factura}.CopyToDataTable())
-                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = Literales.Se_actualizo_el_estatus_de_la_solicitud, .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = dx})
-                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = If(String.IsNullOrWhiteSpace(Mensaje), Literales.Se_actualizo_el_estatus_de_la_solicitud, Mensaje), .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = dx})
+                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = Literales.Se_actualizo_el_estatus_de_la_solicitud, .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = rowIndex})
+                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = If(String.IsNullOrWhiteSpace(Mensaje), Literales.Se_actualizo_el_estatus_de_la_solicitud, Mensaje), .MssgDet = _Cancelaciones_Info.UUID, .StrValue = System.Enum.GetName(GetType(CLS_ComprobanteInfo.eEstatusCancelacion), _Cancelaciones_Info.EstatusCancelacion), .IntValue = rowIndex})
 
                     Catch ex As Exception
-                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = String.Format(Literales.Ocurrieron_errores_al_reponder_la_solicit, ex.Message), .MssgDet = CStr(Factura(Literales.UUID)), .StrValue = CStr(Factura(Literales.EstatusCancelacion)), .IntValue = dx})
+                        CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.ActualizarSolicitudDeCancelacion, .MssgGral = String.Format(Literales.Ocurrieron_errores_al_reponder_la_solicit, ex.Message), .MssgDet = CStr(Factura(Literales.UUID)), .StrValue = CStr(Factura(Literales.EstatusCancelacion)), .IntValue = rowIndex})
                     Finally
-                        dx += 1
+                        rowIndex += 1
                     End Try
                 Next
                 CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.RespondiendoSolicitudes, .MssgGral = Literales.Se_respondieron_todas_las_solicitudes, .MssgDet = Literales.Iniciando_envio_de_notificaciones})
