@@ -21,7 +21,7 @@ Namespace DataLayer
                                                     ByVal dashboardQuestions As List(Of CLS_DashboardQuestionInfo),
                                                     Optional ByVal dashboardDescription As String = "") As Integer
             Try
-                Dim flag As Integer = 0
+                Dim dashboardId As Integer = 0
                 Dim DashboardBAL As New CLS_DashboardBAL
                 Dim Dashboard As CLS_DashboardInfo = DashboardBAL.GetEntityObject(DashboardBAL.GetId(dashboardName))
                 If Dashboard Is Nothing OrElse Dashboard.Id <= 0 Then
@@ -37,13 +37,13 @@ Namespace DataLayer
                 ' Save runs only when UpdateByChk is set; otherwise the stored dashboard is left
                 ' untouched.
                 If Dashboard.UpdateByChk Then
-                    flag = DashboardBAL.Save(Dashboard, dashboardQuestions)
+                    dashboardId = DashboardBAL.Save(Dashboard, dashboardQuestions)
                 End If
                 ' An Id on the entity wins over the Save result. A new dashboard that was not
                 ' saved returns 0.
-                If Dashboard.Id > 0 Then flag = Dashboard.Id
+                If Dashboard.Id > 0 Then dashboardId = Dashboard.Id
 
-                Return flag
+                Return dashboardId
             Catch ex As Exception
                 Throw New Exception(String.Format("{0}.{1}: {2}{3}", Me.GetType().Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, ex.Message, Environment.NewLine))
             End Try
