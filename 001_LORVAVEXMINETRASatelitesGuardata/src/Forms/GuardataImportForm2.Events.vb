@@ -374,7 +374,7 @@ Partial Public Class GuardataImportForm2
                         Dim dr() As DataRow = SucursalDt.Select(String.Format("NUM_DOC = {0}", SucursalId), "", DataViewRowState.CurrentRows)
                         ' Only the first matching branch row is used.
                         If dr IsNot Nothing AndAlso dr.Length > 0 Then
-                            ImportXmlPathButtonEdit.EditValue = dr(0).Item("ImportFilePath").ToString.ToString
+                            ImportXmlPathButtonEdit.EditValue = dr(0).Item("ImportFilePath").ToString
 
                             ' -- refrescamos el datasource
                             Dim dt As DataTable = CType(ValidatedFilesGridControl.DataSource, DataTable)

@@ -282,7 +282,7 @@ Public Class ImportInvoicesForm
                             If SucursalRow IsNot Nothing AndAlso SucursalRow.Length > 0 Then
                                 ' The branch's ImportFilePath replaces the issued-documents
                                 ' folder, and the grid is cleared before that folder is read.
-                                ImportXmlPathButtonEdit.EditValue = SucursalRow(0).Item("ImportFilePath").ToString.ToString
+                                ImportXmlPathButtonEdit.EditValue = SucursalRow(0).Item("ImportFilePath").ToString
                                 Dim dt As DataTable = ValidatedFilesGridControl.DataSource
                                 dt.Clear()
                                 dt.Columns("Sucursal").DefaultValue = NUM_DOC

@@ -336,7 +336,7 @@ Public Class InvoiceImportForm
 
                         If rows IsNot Nothing AndAlso rows.Length > 0 Then
 
-                            ImportXmlPathButtonEdit.EditValue = rows(0)("ImportFilePath").ToString.ToString
+                            ImportXmlPathButtonEdit.EditValue = rows(0)("ImportFilePath").ToString
 
                             Dim datatableCurrent As DataTable = CType(ValidatedFilesGridControl.DataSource, DataTable)
                             ' Clears previous results before the branch folder is scanned.
