@@ -29,7 +29,7 @@ Partial Public NotInheritable Class CancellationForm
                 e.Appearance.BackColor2 = Color.SeaShell
             End If
 
-            If CInt(GridView1.GetRowCellValue(e.RowHandle, "estcancelacion".ToUpper)) = 6 Then
+            If CInt(GridView1.GetRowCellValue(e.RowHandle, "estcancelacion".ToUpper)) = CInt(LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso) Then
                 _Facha = CDate(GridView1.GetRowCellValue(e.RowHandle, "HoraInicioCanc".ToUpper))
                 _Hora = Now
 
