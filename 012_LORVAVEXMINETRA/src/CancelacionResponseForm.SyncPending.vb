@@ -266,7 +266,7 @@ Partial Public NotInheritable Class CancelacionResponseForm
                     ' rows where nothing was sent; it feeds the "x of y" summary.
                     cont += 1
                     oCancelado = FacturasCancelacionBAL.GetCancelacionInfo(oCancelado.UUID)
-                    If oCancelado.EstatusCancelacion = 4 OrElse oCancelado.EstatusCancelacion = 8 Then
+                    If oCancelado.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.AceptacionCancelacion OrElse oCancelado.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.RechazoCancelacion Then
                         Try
                             ' With exactly one row, a non-blank nombreProveedor is used directly
                             ' as the recipient; otherwise the supplier e-mail is looked up by RFC
