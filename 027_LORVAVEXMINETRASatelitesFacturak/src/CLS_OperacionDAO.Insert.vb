@@ -38,7 +38,7 @@ Partial Public Class CLS_OperacionDAO
             ' These are the header fields for the invoice itself.
             Dim objFieldValues As List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues)
             ' This holds one inner list per detail line, kept in Detalle order.
-            Dim p3 As List(Of List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues))
+            Dim ListaDetalle As List(Of List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues))
 
 #Region "Query and tags"
             Dim Tag As String = "@year_@period_"
@@ -198,73 +198,73 @@ Partial Public Class CLS_OperacionDAO
             ' The detail loop and the insert below read OperacionInfo directly.
             CompToCreate = Nothing
             'segunda tabla
-            p3 = New List(Of List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues))
-            ' An empty Detalle leaves p3 empty, so only the header fields are passed on. A
-            ' Detalle of Nothing makes For Each throw before the insert. Lines go into p3 in
+            ListaDetalle = New List(Of List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues))
+            ' An empty Detalle leaves ListaDetalle empty, so only the header fields are passed on. A
+            ' Detalle of Nothing makes For Each throw before the insert. Lines go into ListaDetalle in
             ' the order Detalle enumerates them.
             For Each dRow As CLS_OperacionDetalleInfo In OperacionInfo.Detalle
                 'tercer tabla 
-                Dim p4 As New List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues)
+                Dim CamposLinea As New List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues)
                 ' Each line gets a new list so its fields stay separate from the other lines'.
                 ' Every line sends the same set of field names, whatever its values.
                 With dRow
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_CveProducto", .Identificacion, ModEnums.FieldType.ftInventoryItem))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_NumeroDeParte", .Codigo, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Cantidad", .Cantidad, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Unidades", .Unidades, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Descripcion", .Descripcion, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_PrecioUnitario", .ValorUnitario, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Importe", .Importe, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_PcteIVA", .IvaPorciento, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observacion", .Observaciones, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_SinImpresion", IIf(.ExcluirDelCFD, 1, 0), ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExcluirDeImpresion", IIf(.ExcluirDeImpresion, 1, 0), ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImporteIEPS", .IepsImporte, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_IepsPcte", .IepsPorcentaje, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_CveProducto", .Identificacion, ModEnums.FieldType.ftInventoryItem))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_NumeroDeParte", .Codigo, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Cantidad", .Cantidad, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Unidades", .Unidades, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Descripcion", .Descripcion, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_PrecioUnitario", .ValorUnitario, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Importe", .Importe, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_PcteIVA", .IvaPorciento, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observacion", .Observaciones, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_SinImpresion", IIf(.ExcluirDelCFD, 1, 0), ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExcluirDeImpresion", IIf(.ExcluirDeImpresion, 1, 0), ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImporteIEPS", .IepsImporte, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_IepsPcte", .IepsPorcentaje, ModEnums.FieldType.ftNumber))
                     ' This receives the same IvaPorciento value already sent as _PcteIVA.
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpuestosAplicado", .IvaPorciento, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImporteImpuesto", .IvaImporte, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIVARetenidoImporte", .IVARetImporte, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIVARetenidoPcte", .IVARetPorcentaje, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpISRRetenidoImporte", .ISRRetImporte, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpISRRetenidoPcte", .ISRRetPorcentaje, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIEPSRetenidoImporte", .IepsRetImporte, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIEPSRetenidoPcte", .IepsRetPorcentaje, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpuestosAplicado", .IvaPorciento, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImporteImpuesto", .IvaImporte, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIVARetenidoImporte", .IVARetImporte, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIVARetenidoPcte", .IVARetPorcentaje, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpISRRetenidoImporte", .ISRRetImporte, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpISRRetenidoPcte", .ISRRetPorcentaje, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIEPSRetenidoImporte", .IepsRetImporte, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ImpIEPSRetenidoPcte", .IepsRetPorcentaje, ModEnums.FieldType.ftNumber))
 
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ClaveProdServ", .ClaveProdServ, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ClaveUnidad", .ClaveUnidad, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_MontoDescuento", .DescuentoImporte, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ClaveProdServ", .ClaveProdServ, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ClaveUnidad", .ClaveUnidad, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_MontoDescuento", .DescuentoImporte, ModEnums.FieldType.ftNumber))
 
 
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones2", .Observaciones2, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones3", .Observaciones3, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones4", .Observaciones4, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones5", .Observaciones5, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones6", .Observaciones6, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones7", .Observaciones7, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones8", .Observaciones8, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones9", .Observaciones9, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones10", .Observaciones10, ModEnums.FieldType.ftString))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico1", .ExtraNumerico1, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico2", .ExtraNumerico2, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico3", .ExtraNumerico3, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico4", .ExtraNumerico4, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico5", .ExtraNumerico5, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico6", .ExtraNumerico6, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico7", .ExtraNumerico7, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico8", .ExtraNumerico8, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico9", .ExtraNumerico9, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico10", .ExtraNumerico10, ModEnums.FieldType.ftNumber))
-                    p4.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_DescripcionLarga", .DescripcionLarga, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones2", .Observaciones2, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones3", .Observaciones3, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones4", .Observaciones4, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones5", .Observaciones5, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones6", .Observaciones6, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones7", .Observaciones7, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones8", .Observaciones8, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones9", .Observaciones9, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_Observaciones10", .Observaciones10, ModEnums.FieldType.ftString))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico1", .ExtraNumerico1, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico2", .ExtraNumerico2, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico3", .ExtraNumerico3, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico4", .ExtraNumerico4, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico5", .ExtraNumerico5, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico6", .ExtraNumerico6, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico7", .ExtraNumerico7, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico8", .ExtraNumerico8, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico9", .ExtraNumerico9, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_ExtraNumerico10", .ExtraNumerico10, ModEnums.FieldType.ftNumber))
+                    CamposLinea.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("_DescripcionLarga", .DescripcionLarga, ModEnums.FieldType.ftString))
 
                 End With
-                p3.Add(p4)
+                ListaDetalle.Add(CamposLinea)
             Next
             ' Every header and line field is gathered before this one call. A Nothing in any
             ' nested object therefore raises an exception before anything reaches the
             ' database. The ledger is chosen by OperacionInfo.Serie.BookId, and the Integer
             ' returned is whatever InsertinBook returns.
-            Return CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(OperacionInfo.Serie.BookId, objFieldValues, DirectCast(p3, List(Of List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues))), ConnectionString)
+            Return CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(OperacionInfo.Serie.BookId, objFieldValues, ListaDetalle, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
