@@ -271,8 +271,8 @@ Partial Public Class CLS_ComprobanteDAO
                     hm.GetHeaderTableName(SUCURSALES_BOOKNAME)
             If Not String.IsNullOrEmpty(sucTable) Then
                 Dim sucBAL As New CLS_UserSucursalBAL
-                Dim sss As List(Of CLS_UserSucursalInfo) = sucBAL.GetUserSucursal([GLOBAL].gUsuario.Login)
-                If (sss.Count > 0) Then
+                Dim sucursalesUsuario As List(Of CLS_UserSucursalInfo) = sucBAL.GetUserSucursal([GLOBAL].gUsuario.Login)
+                If (sucursalesUsuario.Count > 0) Then
                     isSucSituacion = True
                 End If
             End If
@@ -281,42 +281,42 @@ Partial Public Class CLS_ComprobanteDAO
             Dim serieTable As String = hm.GetHeaderTableName(SERIES_BOOKNAME)
             If Not String.IsNullOrEmpty(serieTable) Then
                 Dim serieBAL As New CLS_UserSerieBAL
-                Dim sss As List(Of CLS_UserSerieInfo) = serieBAL.GetUserSerie([GLOBAL].gUsuario.Login)
-                If (sss.Count > 0) Then
+                Dim seriesUsuario As List(Of CLS_UserSerieInfo) = serieBAL.GetUserSerie([GLOBAL].gUsuario.Login)
+                If (seriesUsuario.Count > 0) Then
                     isSerieSituacion = True
                 End If
             End If
 
             Dim cmd As String = String.Format(COMPROBANTE_FILTRO_ENLAZADO_BOOK, MINETRA_CURRENTBOOKS_TABLENAME)
-            Dim dt00 As DataTable = ExecuteDatatable(cmd, Nothing, Nothing)
-            Dim cmt As String
+            Dim dtLibros As DataTable = ExecuteDatatable(cmd, Nothing, Nothing)
+            Dim tablaEncabezado As String
             cmd = String.Empty
             Dim lfactura As String =
                     "[$pe_libro:Ebs_Comprobante.libroid$] as $pe_app:Ebs_Comprobante.libroid.app$, " &
                   "[$pe_libro:Ebs_Comprobante.letra$] as $pe_app:Ebs_Comprobante.libroid.app$, " &
                     "[$pe_libro:Ebs_Comprobante.folio$] as [$pe_app:Ebs_Comprobante.libroid.app$], " &
                   "[$pe_libro:Ebs_Comprobante.letra$] + convert(varchar, [$pe_libro:Ebs_Comprobante.folio$]) as $pe_app:Ebs_Comprobante.libroid.app$"
-            Dim cf0 As Integer = dt00.Rows.Count : Dim cf1 As Integer = 1
-            For Each dt00r As DataRow In dt00.Rows
-                Dim libro As Integer = CInt(dt00r("IDLIBROOPERACION"))
-                cmt = hm.GetHeaderTableName(libro)
+            Dim numLibros As Integer = dtLibros.Rows.Count : Dim numLibro As Integer = 1
+            For Each rowLibro As DataRow In dtLibros.Rows
+                Dim libro As Integer = CInt(rowLibro("IDLIBROOPERACION"))
+                tablaEncabezado = hm.GetHeaderTableName(libro)
                 If isSerieSituacion Then
                     If isSucSituacion Then
-                        cmd &= String.Format(COMPROBANTE_DETALLE_FILTRO_SERIE_ENLAZADO, cmt, serieTable, [GLOBAL].gUsuario.Login, sucTable)
+                        cmd &= String.Format(COMPROBANTE_DETALLE_FILTRO_SERIE_ENLAZADO, tablaEncabezado, serieTable, [GLOBAL].gUsuario.Login, sucTable)
                     Else
                         cmd &= String.Format(COMPROBANTE_DETALLE_FILTRO_SERIE,
-                                cmt, serieTable, [GLOBAL].gUsuario.Login)
+                                tablaEncabezado, serieTable, [GLOBAL].gUsuario.Login)
                     End If
                 Else
                     If isSucSituacion Then
                         cmd &= String.Format(COMPROBANTE_DETALLE_FILTRO_SUCURSAL_ENLAZADO,
-                                cmt, sucTable, [GLOBAL].gUsuario.Login)
+                                tablaEncabezado, sucTable, [GLOBAL].gUsuario.Login)
                     Else
-                        cmd &= String.Format(COMPROBANTE_DETALLE_BASE, cmt)
+                        cmd &= String.Format(COMPROBANTE_DETALLE_BASE, tablaEncabezado)
                     End If
                 End If
-                cmd &= IIf(cf0 > cf1, " union ", String.Empty)
-                cf1 += 1
+                cmd &= IIf(numLibros > numLibro, " union ", String.Empty)
+                numLibro += 1
             Next
             Return ExecuteDatatable(cmd, Nothing, Nothing)
         Catch ex As Exception
@@ -334,8 +334,8 @@ Partial Public Class CLS_ComprobanteDAO
                     hm.GetHeaderTableName(SUCURSALES_BOOKNAME)
             If Not String.IsNullOrEmpty(sucTable) Then
                 Dim sucBAL As New CLS_UserSucursalBAL
-                Dim sss As List(Of CLS_UserSucursalInfo) = sucBAL.GetUserSucursal([GLOBAL].gUsuario.Login)
-                If (sss.Count > 0) Then
+                Dim sucursalesUsuario As List(Of CLS_UserSucursalInfo) = sucBAL.GetUserSucursal([GLOBAL].gUsuario.Login)
+                If (sucursalesUsuario.Count > 0) Then
                     isSucSituacion = True
                 End If
             End If
@@ -344,24 +344,24 @@ Partial Public Class CLS_ComprobanteDAO
             Dim serieTable As String = hm.GetHeaderTableName(SERIES_BOOKNAME)
             If Not String.IsNullOrEmpty(serieTable) Then
                 Dim serieBAL As New CLS_UserSerieBAL
-                Dim sss As List(Of CLS_UserSerieInfo) = serieBAL.GetUserSerie([GLOBAL].gUsuario.Login)
-                If (sss.Count > 0) Then
+                Dim seriesUsuario As List(Of CLS_UserSerieInfo) = serieBAL.GetUserSerie([GLOBAL].gUsuario.Login)
+                If (seriesUsuario.Count > 0) Then
                     isSerieSituacion = True
                 End If
             End If
 
             Dim cmd As String = String.Format(COMPROBANTE_FILTRO_ENLAZADO_BOOK, MINETRA_CURRENTBOOKS_TABLENAME)
-            Dim dt00 As DataTable = ExecuteDatatable(cmd, Nothing, Nothing)
-            Dim cmt As String
+            Dim dtLibros As DataTable = ExecuteDatatable(cmd, Nothing, Nothing)
+            Dim tablaEncabezado As String
             cmd = String.Empty
             Dim tablalibros As String = String.Empty
-            For Each dt00r As DataRow In dt00.Rows
-                Dim libro As Integer = CInt(dt00r("IDLIBROOPERACION"))
-                cmt = hm.GetHeaderTableName(libro)
+            For Each rowLibro As DataRow In dtLibros.Rows
+                Dim libro As Integer = CInt(rowLibro("IDLIBROOPERACION"))
+                tablaEncabezado = hm.GetHeaderTableName(libro)
                 If tablalibros = String.Empty Then
-                    tablalibros = String.Format("isnull((select {0} form {0} where {0}.idcomprobante = c.idcomprobante), null)", cmt)
+                    tablalibros = String.Format("isnull((select {0} form {0} where {0}.idcomprobante = c.idcomprobante), null)", tablaEncabezado)
                 Else
-                    tablalibros = String.Format("coalesce({1}, (select {0} form {0} where {0}.idcomprobante = c.idcomprobante))", cmt, tablalibros)
+                    tablalibros = String.Format("coalesce({1}, (select {0} form {0} where {0}.idcomprobante = c.idcomprobante))", tablaEncabezado, tablalibros)
                 End If
             Next
 
@@ -378,13 +378,13 @@ Partial Public Class CLS_ComprobanteDAO
 
             TipoLegal = String.Empty ' Iniciar Variable
 
-            For Each dt00r As DataRow In dt00.Rows
-                Dim libro As Integer = CInt(dt00r("IDLIBROOPERACION"))
-                cmt = hm.GetHeaderTableName(libro)
+            For Each rowLibro As DataRow In dtLibros.Rows
+                Dim libro As Integer = CInt(rowLibro("IDLIBROOPERACION"))
+                tablaEncabezado = hm.GetHeaderTableName(libro)
                 If TipoLegal = String.Empty Then
-                    TipoLegal = String.Format("'{0}'", cmt)
+                    TipoLegal = String.Format("'{0}'", tablaEncabezado)
                 Else
-                    TipoLegal &= String.Format(", '{0}'", cmt)
+                    TipoLegal &= String.Format(", '{0}'", tablaEncabezado)
                 End If
             Next
 #End Region
