@@ -156,7 +156,7 @@ Partial Public Class CLS_OperacionBAL
                             If htIEPS.Contains(detalleCFD.IepsPorcentaje) = True Then
                                 Dim IEPSacumulado As Decimal
                                 IEPSacumulado = htIEPS(detalleCFD.IepsPorcentaje)
-                                htIEPS(detalleCFD.IepsPorcentaje) = DirectCast(IEPSacumulado + detalleCFD.IepsImporte, Decimal)
+                                htIEPS(detalleCFD.IepsPorcentaje) = IEPSacumulado + detalleCFD.IepsImporte
                             Else
                                 htIEPS.Add(detalleCFD.IepsPorcentaje, detalleCFD.IepsImporte)
                             End If
