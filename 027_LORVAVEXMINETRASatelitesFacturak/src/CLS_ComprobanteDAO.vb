@@ -41,8 +41,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim Mes = If(Fecha.Month < 10, String.Format("0{0}", Fecha.Month), Fecha.Month.ToString)
             Dim Book_Name As String = String.Format("{0}_{1}_{2}", "eFact_Cfds", Anio, Mes)
 
-            Dim ComprobanteId As Integer = Insert(ComprobanteInfo, Book_Name, Transaction)
-            Return ComprobanteId
+            Return Insert(ComprobanteInfo, Book_Name, Transaction)
         Catch ex As Exception
             Throw ex
         End Try
@@ -123,11 +122,11 @@ Partial Public Class CLS_ComprobanteDAO
                 '  Nota de Credito venta Global,registrar la cantidad CFDI de facturas que involucra
                 Field_Values.Add(New CLS_FieldValues("NUMEROORDEN", .NumeroOrden))
                 Field_Values.Add(New CLS_FieldValues("NUMEROREMISION", .NumeroRemision))
-                'BUG#76416-Numero de Remision 
+                'Numero de Remision
                 Field_Values.Add(New CLS_FieldValues("PEDIMENTO", .Pedimento))
                 Field_Values.Add(New CLS_FieldValues("FECHAPEDIMENTO", .FechaPedimento))
                 Field_Values.Add(New CLS_FieldValues("ADUANA", .Aduana))
-                'Bug.78318-regsitro de aduana
+                'regsitro de aduana
                 Field_Values.Add(New CLS_FieldValues("ISPAID", If(.IsPaid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 Field_Values.Add(New CLS_FieldValues("UUID", .UUID))
                 If .FechaTimbrado > New DateTime(1950, 1, 1) Then
@@ -142,7 +141,6 @@ Partial Public Class CLS_ComprobanteDAO
                 Field_Values.Add(New CLS_FieldValues("CLAVECLIENTE", .ClaveCliente))
                 Field_Values.Add(New CLS_FieldValues("DEPARTAMENTO", .Departamento))
                 Field_Values.Add(New CLS_FieldValues("ISINGUARDATA", If(.IsInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
-                'Bug#71849
                 Field_Values.Add(New CLS_FieldValues("ISVALID", If(.IsValid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 Field_Values.Add(New CLS_FieldValues("ISCANCELLEDINGUARDATA", If(.IsCancelledInGuardata, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
                 Field_Values.Add(New CLS_FieldValues("IDCLIENTE", .IDCliente, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Number))
