@@ -121,8 +121,7 @@ Public Class CLS_AlmacenDAO : Inherits CLS_BaseDataObject
                 .ConnectionString = Me.ConnectionString
             }
             Dim paramHeaderTableName As String = oMaestra.GetHeaderTableName(m_BookNamePrefix)
-            Dim odt As DataTable = SqlHelper.ExecuteDatatable(String.Format("select num_doc, BaseDatos , Servidor, UsrConexion, Pass,IDAlmacen,NombreAlmacen,Departamento,Documento,SerieFactura from {0}", paramHeaderTableName), Me.ConnectionString)
-            Return odt
+            Return SqlHelper.ExecuteDatatable(String.Format("select num_doc, BaseDatos , Servidor, UsrConexion, Pass,IDAlmacen,NombreAlmacen,Departamento,Documento,SerieFactura from {0}", paramHeaderTableName), Me.ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("No se pudo obtener los datos del almacen. Error: {0}", ex.Message))
         End Try
@@ -134,8 +133,7 @@ Public Class CLS_AlmacenDAO : Inherits CLS_BaseDataObject
                 .ConnectionString = Me.ConnectionString
             }
             Dim paramHeaderTableName As String = oMaestra.GetHeaderTableName(m_BookNamePrefix)
-            Dim odt As DataTable = SqlHelper.ExecuteDatatable(String.Format("select num_doc, BaseDatos , Servidor, UsrConexion, Pass,IDAlmacen,NombreAlmacen,Departamento,Documento,SerieFactura from {0} where {1}", paramHeaderTableName, filtro), Me.ConnectionString)
-            Return odt
+            Return SqlHelper.ExecuteDatatable(String.Format("select num_doc, BaseDatos , Servidor, UsrConexion, Pass,IDAlmacen,NombreAlmacen,Departamento,Documento,SerieFactura from {0} where {1}", paramHeaderTableName, filtro), Me.ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("No se pudo obtener los datos del almacen. Error: {0}", ex.Message))
         End Try

@@ -60,9 +60,7 @@ Public Class CLS_AlmacenaBAL
     Public Function GetAlmacenTableSchema() As DataTable
 
         Try
-            Dim oDTable As DataTable = oAlmacenaDAO.GetAlmacenTableSchema()
-
-            Return oDTable
+            Return oAlmacenaDAO.GetAlmacenTableSchema()
         Catch ex As Exception
             Throw ex
         End Try

@@ -42,8 +42,7 @@ Public Class CLS_CertificadoBAL
             If Not IsThereSameCertificado(CertificadoInfo) Then
                 Return Fe.Insert(CertificadoInfo)
             Else
-                Dim afectados As Integer = Fe.Update(CertificadoInfo)
-                Return afectados
+                Return Fe.Update(CertificadoInfo)
             End If
         Catch ex As Exception
             Throw ex

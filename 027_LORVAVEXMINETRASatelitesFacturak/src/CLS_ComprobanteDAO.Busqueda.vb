@@ -308,8 +308,7 @@ Partial Public Class CLS_ComprobanteDAO
 
     Public Function GetComprobanteByUuidFecha(ByVal UUID As String, ByVal Fecha As Date) As CLS_ComprobanteInfo
         Using Trx As New CLS_SqlCommandWithTransaction(Me.ConnectionString)
-            Dim Comprobante As CLS_ComprobanteInfo = Me.GetComprobanteByUuidFecha(UUID, Fecha, Trx)
-            Return Comprobante
+            Return Me.GetComprobanteByUuidFecha(UUID, Fecha, Trx)
         End Using
     End Function
 

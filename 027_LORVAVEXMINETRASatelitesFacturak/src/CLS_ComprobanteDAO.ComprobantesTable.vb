@@ -502,8 +502,7 @@ Partial Public Class CLS_ComprobanteDAO
                 Query = Query & IIf(filas > contador, String.Format(" {0}{1} ", "UNION ALL", CondicionesSerie), String.Empty)
                 contador = contador + 1
             Next
-            Dim Table As DataTable = SqlHelper.ExecuteDatatable(Query, ConnectionString, 999)
-            Return Table
+            Return SqlHelper.ExecuteDatatable(Query, ConnectionString, 999)
         Catch ex As Exception
             Dim msg As String = String.Format("Se presento el siguiente error {0}", ex.Message)
             Console.WriteLine(msg)

@@ -76,9 +76,7 @@ Partial Public Class CLS_ComprobanteDAO
             Next
             query &= ") AS T" & vbCrLf
             query &= "GROUP BY T.t,T.ssc,T.accounter_id;"
-            Dim dataTemp As DataTable = ExecuteDatatable(query, Nothing, Nothing)
-
-            Return dataTemp
+            Return ExecuteDatatable(query, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try
@@ -115,8 +113,7 @@ Partial Public Class CLS_ComprobanteDAO
                 End If
                 tableIndex += 1
             Next
-            Dim dataTemp As DataTable = ExecuteDatatable(query, Nothing, Nothing)
-            Return dataTemp
+            Return ExecuteDatatable(query, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try
@@ -177,8 +174,7 @@ Partial Public Class CLS_ComprobanteDAO
             Next
             query &= ") AS T" & vbCrLf
             query &= "GROUP BY T.t,T.ssc,T.accounter_id;"
-            Dim dataTemp As DataTable = ExecuteDatatable(query, Nothing, Nothing)
-            Return dataTemp
+            Return ExecuteDatatable(query, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try
@@ -256,9 +252,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             query &= ") AS T" & vbCrLf
             query &= "GROUP BY T.t,T.ssc,T.accounter_id;"
-            Dim dataTemp As DataTable = ExecuteDatatable(query, Nothing, Nothing)
-
-            Return dataTemp
+            Return ExecuteDatatable(query, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try

@@ -32,8 +32,7 @@ Partial Public Class CLS_ComprobanteDAO
                 index += 1
             Next
             strSQL = strSQL & TBL_CFDi_FACTURAK & Space(1) & " WHERE MAESTRA.ESBORRADO = 0 ORDER BY MAESTRA.FICHA_ID ASC"
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(strSQL, MyBase.ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(strSQL, MyBase.ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -56,8 +55,7 @@ Partial Public Class CLS_ComprobanteDAO
                 strSQL &= IIf(rowCount > index, String.Format(JOIN_NEXT_TABLE, TBL_CFDi_FACTURAK, tableName), String.Empty)
                 index += 1
             Next
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(strSQL, MyBase.ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(strSQL, MyBase.ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -83,8 +81,7 @@ Partial Public Class CLS_ComprobanteDAO
                 strSQL &= IIf(rowCount > index, String.Format(JOIN_NEXT_TABLE, TBL_CFDi_FACTURAK, tableName), String.Empty)
                 index += 1
             Next
-            Dim dt As DataTable = MyBase.ExecuteDatatable(strSQL)
-            Return dt
+            Return MyBase.ExecuteDatatable(strSQL)
 
         Catch ex As Exception
             Dim err As String = $"Error al recuperar comprobantes de la fecha. {ex.Message}"
@@ -104,8 +101,7 @@ Partial Public Class CLS_ComprobanteDAO
             sql.AppendFormat(CREATE_JOIN, TBL_CFDi_FACTURAK)
             sql.AppendFormat(CREATE_JOIN_ON, TBL_CFDi_FACTURAK)
             sql.AppendFormat(ADD_WHERE, BookName)
-            Dim dt As DataTable = MyBase.ExecuteDatatable(sql.ToString)
-            Return dt
+            Return MyBase.ExecuteDatatable(sql.ToString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -134,8 +130,7 @@ Partial Public Class CLS_ComprobanteDAO
                 strSQL &= IIf(rowCount > index, String.Format(JOIN_NEXT_TABLE, TBL_CFDi_FACTURAK, tableName), String.Empty)
                 index += 1
             Next
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(strSQL, MyBase.ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(strSQL, MyBase.ConnectionString)
 
         Catch ex As Exception
             Throw ex

@@ -181,9 +181,7 @@ Partial Public Class CLS_ComprobanteDAO
 
     Public Function GetEmployeedAll() As DataTable
         Try
-            Dim dtDatos As DataTable = SqlHelper.ExecuteDatatable(Empleados.GET_EMPLEADOS, ConnectionString)
-
-            Return dtDatos
+            Return SqlHelper.ExecuteDatatable(Empleados.GET_EMPLEADOS, ConnectionString)
 
         Catch
 
@@ -195,9 +193,7 @@ Partial Public Class CLS_ComprobanteDAO
 
     Public Function GetCountEmployees() As DataTable
         Try
-            Dim dtDatos As DataTable = SqlHelper.ExecuteDatatable(Empleados.GET_COUNTEMPLOYEES, ConnectionString)
-
-            Return dtDatos
+            Return SqlHelper.ExecuteDatatable(Empleados.GET_COUNTEMPLOYEES, ConnectionString)
 
         Catch
 
@@ -210,9 +206,7 @@ Partial Public Class CLS_ComprobanteDAO
 
     Public Function GetCatalogos() As DataTable
         Try
-            Dim dtDatos As DataTable = SqlHelper.ExecuteDatatable(Empleados.GET_COUNTEMPLOYEES_ZALBENO, ConnectionString)
-
-            Return dtDatos
+            Return SqlHelper.ExecuteDatatable(Empleados.GET_COUNTEMPLOYEES_ZALBENO, ConnectionString)
 
         Catch
 
@@ -224,9 +218,7 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function GetTopEmployeesAll(ByVal Registros As Integer) As DataTable
 
         Try
-            Dim dtDatos As DataTable = SqlHelper.ExecuteDatatable(String.Format(Empleados.GET_TOPEMPLOYEES, Registros), ConnectionString)
-
-            Return dtDatos
+            Return SqlHelper.ExecuteDatatable(String.Format(Empleados.GET_TOPEMPLOYEES, Registros), ConnectionString)
 
         Catch
 

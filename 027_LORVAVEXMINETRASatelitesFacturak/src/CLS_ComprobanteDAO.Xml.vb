@@ -52,8 +52,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim HeaderTableName As String = ds.GetHeaderTableName(ComprobanteInfo.ComprobanteBookId)
             Dim bookTable As String = HeaderTableName
             If Not String.IsNullOrWhiteSpace(bookTable) Then
-                Dim xml As String = SqlHelper.ExecuteScalar($"select SrvFacturak_genxml from {bookTable} where id = {ComprobanteInfo.Id}", ConnectionString)
-                Return xml
+                Return SqlHelper.ExecuteScalar($"select SrvFacturak_genxml from {bookTable} where id = {ComprobanteInfo.Id}", ConnectionString)
             Else
                 Return Nothing
             End If
@@ -86,8 +85,7 @@ Partial Public Class CLS_ComprobanteDAO
             End If
 
             Dim uuidSql As String = UUID.Replace("'", "''")
-            Dim xml As String = SqlHelper.ExecuteScalar($"select SrvFacturak_genxml from {bookTable} where uuid = '{uuidSql}'", ConnectionString)
-            Return xml
+            Return SqlHelper.ExecuteScalar($"select SrvFacturak_genxml from {bookTable} where uuid = '{uuidSql}'", ConnectionString)
         Catch ex As Exception
             Throw New Exception($"Error al Generar El Xml.  {ex.Message}")
         End Try
@@ -280,9 +278,7 @@ Partial Public Class CLS_ComprobanteDAO
                 .Add("@Mes", Mes)
             End With
             'Sub_SrvFacturak_Buqueda_Detalle_Venta_Facturas_Year_Month 
-            Dim Comp As DataTable = SqlHelper.GetTableFromStoredProcedure("sub_SrvFacturak_Buqueda_Detalle_Venta_Facturas_Year_Month", Buq_Params, ConnectionString)
-
-            Return Comp
+            Return SqlHelper.GetTableFromStoredProcedure("sub_SrvFacturak_Buqueda_Detalle_Venta_Facturas_Year_Month", Buq_Params, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -320,10 +316,7 @@ Partial Public Class CLS_ComprobanteDAO
                 .Add("@ffin", If(String.IsNullOrEmpty(ffin), String.Empty, fecha_fin.ToString("yyyyMMdd 00:00:00")))
             End With
 
-            Dim Comp As DataTable = SqlHelper.GetTableFromStoredProcedure("sub_SrvFacturak_Buqueda_Detalle_Venta_Facturas_Year_Month", Buq_Params, ConnectionString)
-
-
-            Return Comp
+            Return SqlHelper.GetTableFromStoredProcedure("sub_SrvFacturak_Buqueda_Detalle_Venta_Facturas_Year_Month", Buq_Params, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try

@@ -160,8 +160,7 @@ Public Class CLS_Configurar_Formulario_DAL
     Public Function GetComponente(ByVal Formulario As String, ByVal Tipo As String) As DataTable
         Try
             Dim TableName As String = New CLS_MAESTRA().GetHeaderTableName(m_BookNamePrefix)
-            Dim Dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT DISTINCT * from {0} where formulario='{1}' and tipo='{2}' order by Componente", TableName, EscapeSqlValue(Formulario), EscapeSqlValue(Tipo)), ConnectionString)
-            Return Dt
+            Return SqlHelper.ExecuteDatatable(String.Format("SELECT DISTINCT * from {0} where formulario='{1}' and tipo='{2}' order by Componente", TableName, EscapeSqlValue(Formulario), EscapeSqlValue(Tipo)), ConnectionString)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try

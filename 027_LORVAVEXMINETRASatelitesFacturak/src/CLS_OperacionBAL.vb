@@ -176,8 +176,7 @@ Partial Public Class CLS_OperacionBAL
             OperacionDAO.ConnectionString = ConnectionString
 
             Me.m_OperacionDAO = OperacionDAO
-            Dim Tabla As DataTable = Me.m_OperacionDAO.GetOperacionesTable(False, CamposExtra, SkipSeriesId)
-            Return Tabla
+            Return Me.m_OperacionDAO.GetOperacionesTable(False, CamposExtra, SkipSeriesId)
         Catch ex As Exception
             Throw ex
         End Try
@@ -188,8 +187,7 @@ Partial Public Class CLS_OperacionBAL
             OperacionDAO.ConnectionString = ConnectionString
 
             Me.m_OperacionDAO = OperacionDAO
-            Dim Tabla As DataTable = Me.m_OperacionDAO.GetOperacionesTableALDEVIA(True, CamposExtra, SkipSeriesId)
-            Return Tabla
+            Return Me.m_OperacionDAO.GetOperacionesTableALDEVIA(True, CamposExtra, SkipSeriesId)
         Catch ex As Exception
             Throw ex
         End Try

@@ -281,8 +281,7 @@ Partial Public Class CLS_OperacionDAO
 
             ' Header and lines go to InsertinBook in one call, using this object's
             ' ConnectionString.
-            Dim ret As Integer = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(SerieInfo.BookId, ListaEncabezado, ListaDetalle, ConnectionString)
-            Return ret
+            Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(SerieInfo.BookId, ListaEncabezado, ListaDetalle, ConnectionString)
 
         Catch __ex As Exception
 

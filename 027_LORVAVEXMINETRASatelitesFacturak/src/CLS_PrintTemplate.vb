@@ -118,8 +118,7 @@ Public Class CLS_PrintTemplateDAO
             vMaestra.ConnectionString = Me.ConnectionString
             Dim vHeaderTableName As String = vMaestra.GetHeaderTableName(LibraryName:=BookName)
             Dim vSQL As String = String.Format("SELECT * FROM {0}", vHeaderTableName)
-            Dim vDataTable As DataTable = Me.ExecuteDatatable(vSQL, Nothing, Nothing)
-            Return vDataTable
+            Return Me.ExecuteDatatable(vSQL, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try
@@ -131,8 +130,7 @@ Public Class CLS_PrintTemplateDAO
             vMaestra.ConnectionString = Me.ConnectionString
             Dim vHeaderTableName As String = vMaestra.GetHeaderTableName(LibraryName:=BookName)
             ' Returns only the rows whose TemplateName equals this fixed literal.
-            Dim vDt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable("SELECT * FROM " & vHeaderTableName & " WHERE TemplateName = 'API_e-Factura'", Me.ConnectionString)
-            Return vDt
+            Return PROCNASA.DataAccess.SqlHelper.ExecuteDatatable("SELECT * FROM " & vHeaderTableName & " WHERE TemplateName = 'API_e-Factura'", Me.ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try

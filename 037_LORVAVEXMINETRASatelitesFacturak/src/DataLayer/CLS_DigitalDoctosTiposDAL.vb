@@ -176,8 +176,7 @@ Public Class CLS_DigitalDoctosTiposDAL
                 'Creo el query para el encabezado
                 Dim query As String = String.Format("select * from {0} where num_doc > 0;", headerTable)
                 'Obtengo el detalle
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(query, ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(query, ConnectionString)
             Else
                 Throw New Exception(String.Format("No encontré la tabla de encabezado del book {0}", CLS_DigitalDoctosTiposDAL.BookName))
             End If
