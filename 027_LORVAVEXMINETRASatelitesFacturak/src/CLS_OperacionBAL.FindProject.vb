@@ -13,8 +13,6 @@ Imports CryptoLib
 
 Partial Public Class CLS_OperacionBAL
 
-#Region "Parte IV"
-
     ''' <summary>
     ''' Returns the ebook database name for "SINF" and a full SQL connection string for "GUARDATA".
     ''' Proyecto is matched exactly, case included. Any other value, a missing or empty project
@@ -118,7 +116,5 @@ Partial Public Class CLS_OperacionBAL
                 fe.NextFolio = oCtrl.NumeroControl
         End Select
     End Sub
-
-#End Region
 
 End Class
