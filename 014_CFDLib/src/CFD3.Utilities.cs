@@ -256,14 +256,12 @@ namespace CFDLib
         public static String EncodeTo64(String toEncode)
         {
             Encoding aSCII = Encoding.ASCII;
-            String str1 = CFD3.EncodeTo64(aSCII.GetBytes(toEncode));
-            return str1;
+            return CFD3.EncodeTo64(aSCII.GetBytes(toEncode));
         }
 
         public static String EncodeTo64(Byte[] toEncodeAsBytes)
         {
-            String str = Convert.ToBase64String(toEncodeAsBytes);
-            return str;
+            return Convert.ToBase64String(toEncodeAsBytes);
         }
     }
 }

@@ -437,8 +437,7 @@ namespace CFDLib
         {
             try
             {
-                string worker = string.Empty;
-                return worker;
+                return string.Empty;
             }
             catch (System.Exception)
             {
