@@ -22,8 +22,7 @@ Namespace ABCP.DataLayer
 
                     ' The CASE returns a BIT, which converts directly to Boolean. Only TABLE_NAME
                     ' is matched, so a LockTable in any schema counts.
-                    Dim Exits As Boolean = SqlHelper.ExecuteScalar(SQL.ToString(), ConnectionString)
-                    Return Exits
+                    Return SqlHelper.ExecuteScalar(SQL.ToString(), ConnectionString)
                 Else
                     Throw New Exception("No se ha podido inicializar la conexion de consulta")
                 End If

@@ -43,8 +43,7 @@ Public Class CLS_EXEC02
                     ' The INSERT and the SELECT of scope_identity() run as one batch, so the
                     ' scalar returned is the Id created by this insert in this scope, not one made
                     ' by another session.
-                    Dim lintResult As Integer = CInt(SQL.SQLDisconectedSchema.ExecuteScalar("INSERT INTO EXEC02 (GRP1, PATH, ICON) VALUES ('" & Funciones.sqlEscape(.OptionType) & "', '" & Funciones.sqlEscape(.Path) & "', '" & Funciones.sqlEscape(.Icon) & "') SELECT CAST(scope_identity() AS int)", ConnectionString))
-                    Return lintResult
+                    Return CInt(SQL.SQLDisconectedSchema.ExecuteScalar("INSERT INTO EXEC02 (GRP1, PATH, ICON) VALUES ('" & Funciones.sqlEscape(.OptionType) & "', '" & Funciones.sqlEscape(.Path) & "', '" & Funciones.sqlEscape(.Icon) & "') SELECT CAST(scope_identity() AS int)", ConnectionString))
                 End With
             Else
                 Throw New Exception("[CLS_EXEC02.Insert(ExeConfig as CLS_OptionTypeInfo] The parameter customer object is null.")
@@ -67,8 +66,7 @@ Public Class CLS_EXEC02
         Try
             If ExeConfig IsNot Nothing Then
                 With ExeConfig
-                    Dim lintResult As Integer = CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("UPDATE EXEC02 SET GRP1 = '{0}', PATH = '{1}', ICON = '{2}' WHERE Id = {3} SELECT @@ROWCOUNT", Funciones.sqlEscape(.OptionType), Funciones.sqlEscape(.Path), Funciones.sqlEscape(.Icon), .Id), ConnectionString))
-                    Return lintResult
+                    Return CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("UPDATE EXEC02 SET GRP1 = '{0}', PATH = '{1}', ICON = '{2}' WHERE Id = {3} SELECT @@ROWCOUNT", Funciones.sqlEscape(.OptionType), Funciones.sqlEscape(.Path), Funciones.sqlEscape(.Icon), .Id), ConnectionString))
                 End With
             Else
                 Throw New Exception("[CLS_EXEC02.Insert(ExeConfig as CLS_OptionTypeInfo] The parameter customer object is null.")
@@ -89,8 +87,7 @@ Public Class CLS_EXEC02
         Try
             If ExeConfig IsNot Nothing Then
                 With ExeConfig
-                    Dim lintResult As Integer = CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("DELETE FROM EXEC02 WHERE Id = {0} SELECT @@ROWCOUNT", .Id), ConnectionString))
-                    Return lintResult
+                    Return CInt(SQL.SQLDisconectedSchema.ExecuteScalar(String.Format("DELETE FROM EXEC02 WHERE Id = {0} SELECT @@ROWCOUNT", .Id), ConnectionString))
                 End With
             Else
                 Throw New Exception("[CLS_EXEC02.Insert(ExeConfig as CLS_OptionTypeInfo] The parameter customer object is null.")
@@ -192,8 +189,7 @@ L_notFound:
     Public Function GetId(OptionType As String) As Integer
         ' There is no Try here, so errors reach the caller without being wrapped. If the scalar
         ' comes back as Nothing, CInt turns it into 0.
-        Dim sqlResult As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("SELECT TOP 1 Id FROM EXEC02 WHERE GRP1 = '{0}'", Funciones.sqlEscape(OptionType)), ConnectionString))
-        Return sqlResult
+        Return CInt(SqlHelper.ExecuteScalar(String.Format("SELECT TOP 1 Id FROM EXEC02 WHERE GRP1 = '{0}'", Funciones.sqlEscape(OptionType)), ConnectionString))
     End Function
 
     ''' <summary>

@@ -272,8 +272,7 @@ inner join [RIBBON_CONFIG] p on(p.[FN_Id] = e.[FN_Parent_Id]){vbCrLf}"
     Public Function FindProgramCodeItem(ItemId As Integer) As String
       Try
         If ItemId > 0 Then
-          Dim result As String = SqlHelper.ExecuteScalar(String.Format("select top 1 [" & FN_CODE & "] from [" & TABLE & "] where [" & FN_ITEM_ID & "] = {0}", ItemId), Me.ConnectionString)
-          Return result
+          Return SqlHelper.ExecuteScalar(String.Format("select top 1 [" & FN_CODE & "] from [" & TABLE & "] where [" & FN_ITEM_ID & "] = {0}", ItemId), Me.ConnectionString)
         Else
           Return Nothing
         End If

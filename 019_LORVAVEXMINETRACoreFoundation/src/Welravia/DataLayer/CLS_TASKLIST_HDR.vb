@@ -99,9 +99,8 @@ Namespace Welravia.DataLayer
         Public Function [Delete](TaskListId As Integer) As Integer
             Try
                 ' TaskListId is an Integer, so formatting it into the statement adds only digits.
-                Dim TaskList_Id As Integer = SqlHelper.ExecuteScalar(String.Format(p.a(-1565823892), TaskListId), ConnectionString)
 
-                Return TaskList_Id
+                Return SqlHelper.ExecuteScalar(String.Format(p.a(-1565823892), TaskListId), ConnectionString)
             Catch ex As Exception
                 Dim msg As String = String.Format(p.a(-1565787319), ex.Message)
                 Console.WriteLine(msg)
@@ -396,8 +395,7 @@ Namespace Welravia.DataLayer
             Try
                 ' Unlike the other methods, this one rethrows without writing to the console. It
                 ' reuses the same message format as GetTaskListName.
-                Dim Id As Integer = SqlHelper.ExecuteScalar(String.Format(p.a(-1565827072), PROCNASA.Funciones.sqlEscape(TaskList_Name)), ConnectionString)
-                Return Id
+                Return SqlHelper.ExecuteScalar(String.Format(p.a(-1565827072), PROCNASA.Funciones.sqlEscape(TaskList_Name)), ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format(p.a(-1565826087), ex.Message))
             End Try

@@ -41,8 +41,7 @@ Namespace eBOOK.DataLayer
                             ' MAX over an empty table still returns one row holding NULL, so a
                             ' book with no documents yields 0.
                             If Not IsDBNull(dt.Rows(0)(0)) Then
-                                Dim MaxNumber As Integer = CInt(dt.Rows(0)(0))
-                                Return MaxNumber
+                                Return CInt(dt.Rows(0)(0))
                             End If
                         End If
                     End If
@@ -64,8 +63,7 @@ Namespace eBOOK.DataLayer
                 ' Failures from either call are wrapped again here, so the message carries the
                 ' prefix twice.
                 Dim BookId As Integer = New CLS_Conf_Bloq().GetBookId(BookName)
-                Dim MaxNumber As Integer = GetLastAssignedDocumentNumber(BookId)
-                Return MaxNumber
+                Return GetLastAssignedDocumentNumber(BookId)
             Catch ex As Exception
                 Dim errormes As String = String.Format("Error al recuperar el número máximo de documento: {0}", ex.Message)
                 Console.WriteLine(errormes)
@@ -74,8 +72,7 @@ Namespace eBOOK.DataLayer
         End Function
 
         Public Shared Function MinetraVariables() As String
-            Dim vars As String = "[MinetraSystemDate]"
-            Return vars
+            Return "[MinetraSystemDate]"
         End Function
 
         Public Shared Function MinetraWrite(ByVal AssemblyBookId As String) As String

@@ -285,8 +285,7 @@ Public Class CLS_MENU
     End Function
     Public Function FindProgramCodeItem(ItemId As Integer) As String
         Try
-            Dim result As String = er.FindProgramCodeItem(ItemId)
-            Return result
+            Return er.FindProgramCodeItem(ItemId)
         Catch ex As Exception
             Throw New Exception(String.Format("Error. No se pudo leer el código del programa. Error:{0}", ex.Message))
         End Try
@@ -294,8 +293,7 @@ Public Class CLS_MENU
 
     Public Function ExistProgramCode(ProgramCode As String) As Integer
         Try
-            Dim result As Integer = er.ExistProgramCode(ProgramCode)
-            Return result
+            Return er.ExistProgramCode(ProgramCode)
         Catch ex As Exception
             Throw New Exception(String.Format("Error. No se pudo validar la existencia del código del programa en el menú. Error:{0}", ex.Message))
         End Try

@@ -365,9 +365,8 @@ Namespace eBook.BusinessLayer
         Public Function DeleteLogic() As Boolean
             Try
                 If fx Is Nothing Then Me.fx = New DataLayer.CLS_Template
-                Dim result As Boolean = fx.DeleteLogic()
 
-                Return result
+                Return fx.DeleteLogic()
 
             Catch ex As Exception
 

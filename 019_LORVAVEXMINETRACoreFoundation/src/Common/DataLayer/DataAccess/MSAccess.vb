@@ -29,8 +29,7 @@ Public Class MSAccess
     Public Shared Function AccessConnectionString(ByVal MdbFile As String, ByVal Password As String) As String
         Try
             ' The password is always placed in the string, even when it is empty.
-            Dim CNString As String = String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0};Jet OLEDB:Database Password={1}", MdbFile, Password)
-            Return CNString
+            Return String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0};Jet OLEDB:Database Password={1}", MdbFile, Password)
         Catch ex As Exception
 
             Dim msg As String = String.Format("Couldn't fetch connection string. Reason: ""{0}""", ex.Message)

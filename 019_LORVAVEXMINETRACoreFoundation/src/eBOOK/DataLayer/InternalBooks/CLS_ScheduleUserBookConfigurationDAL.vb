@@ -183,8 +183,7 @@ Public Class CLS_ScheduleUserBookConfigurationDAL
         End With
         ' Only field values come from ScheduleConfigInfo. The other arguments are fixed, so the
         ' caller cannot choose which record is updated.
-        Dim B As Integer = Functions.UpdateinBook(CLS_ScheduleUserBookConfigurationDAL.BookName, camps, Nothing, 1L, CONFIG.CONN_STRING_BOOK)
-        Return B
+        Return Functions.UpdateinBook(CLS_ScheduleUserBookConfigurationDAL.BookName, camps, Nothing, 1L, CONFIG.CONN_STRING_BOOK)
     End Function
 
 #End Region

@@ -479,8 +479,7 @@ Public Class CLS_EndUserEmployeeBAL
 					helpInfo.Code = String.Format(BOOK_DEFAULT_HELP_CODE, BookId.ToString)
 					helpInfo.Header1 = BOOK_STD_ENDUSER
 					helpInfo.TableName = HeaderTableName
-					Dim ohelpID As Integer = _HelpDal.Insert(helpInfo)
-					Return ohelpID
+					Return _HelpDal.Insert(helpInfo)
 				Else
 					Return _TabEstList(0).Id
 				End If
