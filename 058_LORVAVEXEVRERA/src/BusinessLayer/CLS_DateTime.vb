@@ -53,8 +53,7 @@ Public Class CLS_DateTime
         '* Verifica de esta forma el formato que se ha configurado 
         '* para tener homologación de formato de fechas con texto.
         '****************************************************************************
-        Dim shortDatePattern As String = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern
-        Return shortDatePattern
+        Return System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern
     End Function
     Public Shared Function ParseExact(DateString As String) As DateTime
         Dim formats As String()

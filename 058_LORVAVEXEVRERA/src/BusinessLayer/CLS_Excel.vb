@@ -272,8 +272,7 @@ Namespace BusinessLayer
             Try
                 ' Cells are read as their formatted text and no column types are inferred, so
                 ' every sheet becomes a table of text values.
-                Dim dsExcel As DataSet = SpreadsheetGear.Factory.GetWorkbook(FileName).GetDataSet(SpreadsheetGear.Data.GetDataFlags.FormattedText Or SpreadsheetGear.Data.GetDataFlags.NoColumnTypes)
-                Return dsExcel
+                Return SpreadsheetGear.Factory.GetWorkbook(FileName).GetDataSet(SpreadsheetGear.Data.GetDataFlags.FormattedText Or SpreadsheetGear.Data.GetDataFlags.NoColumnTypes)
             Catch ex As Exception
                 ' The new exception carries only the original message, not the original exception.
                 Dim nex As New Exception(String.Format("Error al leer datos de fichero excel. Detalles: {0}", ex.Message))

@@ -98,8 +98,7 @@ Namespace BusinessLayer
                 If Not String.IsNullOrEmpty(Value) Then
                     Dim NormalizedValue As String = Value.Normalize(System.Text.NormalizationForm.FormD)
                     Dim RegularExpression = New Text.RegularExpressions.Regex(Regex)
-                    Dim CleanValue As String = RegularExpression.Replace(NormalizedValue, String.Empty)
-                    Return CleanValue
+                    Return RegularExpression.Replace(NormalizedValue, String.Empty)
                 Else
                     Return Value
                 End If

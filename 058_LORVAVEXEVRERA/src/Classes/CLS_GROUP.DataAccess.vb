@@ -182,8 +182,7 @@ Partial Public Class CLS_GROUP
             ' shown.
             Dim DTG As DataTable = SqlHelper.ExecuteDatatable("select Code,Description from Group_", ConnectionString)
             If DTG IsNot Nothing Then
-                Dim DTGr As DataTable = DTG
-                Return DTGr
+                Return DTG
             Else
                 Return Nothing
             End If
@@ -198,8 +197,7 @@ Partial Public Class CLS_GROUP
         Try
             Dim Answer As DataTable = SqlHelper.ExecuteDatatable("select * from Group_", ConnectionString)
             If Answer IsNot Nothing Then
-                Dim DTGr As DataTable = Answer
-                Return DTGr
+                Return Answer
             Else
                 Return Nothing
             End If

@@ -147,8 +147,7 @@ Public Class SqlHelper
                     If Conn IsNot Nothing Then
                         ' On this path CommandTimeout is not passed on. The command uses the
                         ' connection's connect timeout instead.
-                        Dim dtResult As DataTable = ExecuteDatatable(SelectStatement, Conn.Item1, Conn.Item2, Parameters)
-                        Return dtResult
+                        Return ExecuteDatatable(SelectStatement, Conn.Item1, Conn.Item2, Parameters)
                     End If
                 Else
                     Dim dt As New DataTable()
@@ -1679,9 +1678,8 @@ Public Class SqlHelper
     Public Shared Function StoreProcedureExists(ByVal SPName As String) As Boolean
         Try
             ' Only the name is compared, in any schema. No row gives CInt(Nothing) = 0, so False.
-            Dim result As Boolean = CInt(ExecuteScalar(String.Format("select 1 from sysobjects where xtype = 'P' and name = '{0}'", EscapeSqlText(SPName)), [GLOBAL].CONFIG.SystemConnectionString)) = 1
 
-            Return result
+            Return CInt(ExecuteScalar(String.Format("select 1 from sysobjects where xtype = 'P' and name = '{0}'", EscapeSqlText(SPName)), [GLOBAL].CONFIG.SystemConnectionString)) = 1
         Catch ex As Exception
             Dim msgReturn As String = String.Format("Error en SQLHelper.StoreProcedureExists(): {0}", ex.Message)
 
