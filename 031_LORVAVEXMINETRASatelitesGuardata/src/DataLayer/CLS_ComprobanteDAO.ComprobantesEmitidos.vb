@@ -118,8 +118,7 @@ Namespace DataLayer
                 Else
                     query = String.Format("select * from {0} where (num_doc>0)and(num_doc={1}) and isnull(SerieID,0)<>0;", HeaderTableName, ComprobanteInfo.Id)
                 End If
-                Dim resultData As DataTable = ExecuteDatatable(query, Nothing, Nothing)
-                Return resultData
+                Return ExecuteDatatable(query, Nothing, Nothing)
             Catch ex As Exception
                 Throw ex
             End Try

@@ -140,8 +140,7 @@ Namespace DataLayer
                     ListOfFV.Add(New CLS_FieldValues("EstadoPagado", .EstadoPagado, ModEnums.FieldType.Char))
                 End With
                 'actualizamos los datos del book
-                Dim bookId As Integer = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, ListOfFV, Nothing, ComprobanteInfo.Id, ConnectionString)
-                Return bookId
+                Return CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, ListOfFV, Nothing, ComprobanteInfo.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try

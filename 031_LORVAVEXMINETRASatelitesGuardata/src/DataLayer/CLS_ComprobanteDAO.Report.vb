@@ -406,8 +406,7 @@ Partial Public Class CLS_ComprobanteDAO
             Sql.AppendFormat("left outer join dbMaestra maestra {0}", vbCrLf)
             Sql.AppendFormat("on configuracion.cve_bloq = maestra.Cve_Bloq {0}", vbCrLf)
             Sql.AppendFormat("where (des_bloq like '{0}%') and estatus = 'A';", m_BookNamePrefix)
-            Dim dt As DataTable = ExecuteDatatable(Sql.ToString, Nothing, Nothing)
-            Return dt
+            Return ExecuteDatatable(Sql.ToString, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try

@@ -206,8 +206,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer
                     Dim jobUpdateStatus = New StringBuilder
                     jobUpdateStatus.AppendFormat("UPDATE {0} SET {4} = '{1}' WHERE {2} IN({3})", TableName, If(ValueUpdate, String.Empty).Replace("'", "''"), ColumnKey, List, ColumnUpdate)
                     CLS_FileAccess.WriteTextFile(String.Format("{0}.txt", Date.Now.ToString("yyyyMMddhhmmss")), jobUpdateStatus.ToString)
-                    Dim Res As String = CStr(SqlHelper.ExecuteNonQuery(jobUpdateStatus.ToString, _ConnectionString))
-                    Return Res
+                    Return CStr(SqlHelper.ExecuteNonQuery(jobUpdateStatus.ToString, _ConnectionString))
                 Else
                     Return CStr(0)
 

@@ -381,8 +381,7 @@ Public Class CLS_SerieDAO
             m.ConnectionString = ConnectionString
             Dim Query = "select * from {0} where (num_doc>0) and (Active=1)"
             Query = String.Format(Query, m.GetHeaderTableName(m_BookNamePrefix))
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(Query, ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -394,8 +393,7 @@ Public Class CLS_SerieDAO
             m.ConnectionString = ConnectionString
             Dim Query = "select * from {0} where (num_doc>0) and (Active=1) and (ISNULL(IsRetencion,0)<>1)"
             Query = String.Format(Query, m.GetHeaderTableName(m_BookNamePrefix))
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(Query, ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -409,8 +407,7 @@ Public Class CLS_SerieDAO
             Dim Tname As String = m.GetHeaderTableName(m_BookNamePrefix)
             Dim UserSerieTable As String = m.GetHeaderTableName("eFact_UserSerie")
             Query = String.Format(Query, Tname, UserSerieTable, Filtro)
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(Query, ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -422,8 +419,7 @@ Public Class CLS_SerieDAO
             m.ConnectionString = ConnectionString
             Dim Query = "select * from {0} where (num_doc>0)"
             Query = String.Format(Query, m.GetDetailTableName(m_BookNamePrefix))
-            Dim dt As DataTable = ExecuteDatatable(Query, Nothing, Nothing)
-            Return dt
+            Return ExecuteDatatable(Query, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try
@@ -654,8 +650,7 @@ Public Class CLS_SerieDAO
             m.ConnectionString = ConnectionString
             Dim dtn = m.GetDetailTableName(m_BookNamePrefix)
             Dim sql = String.Format("SELECT SERIALKEY FROM {0} where num_doc > 0", dtn)
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql, ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(sql, ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio: {0}", ex.Message))
         End Try

@@ -38,8 +38,7 @@ Public Class CLS_TipoComprobanteDAO
             _fields.Add(New CLS_FieldValues("TipoOperacion", CStr(CType(TipoInfo.TipoOperacion, Integer)), ModEnums.FieldType.Numeric))
             ' Returns the key that InsertinBook gives the new row, which the other methods treat
             ' as num_doc.
-            Dim _InsertedKey As Integer = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(m_BookNamePrefix, _fields, Nothing, Me.ConnectionString)
-            Return _InsertedKey
+            Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(m_BookNamePrefix, _fields, Nothing, Me.ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try

@@ -155,8 +155,7 @@ Namespace DataLayer
                 HeaderTableName = maestra.GetHeaderTableName([BookName])
                 If Not String.IsNullOrEmpty(HeaderTableName) Then
                     Dim SQL As String = String.Format("UPDATE {0} SET {1} = ({2} * -1) WHERE {3} = {4}; SELECT @@RowCount ", HeaderTableName, FieldName.Id, FieldName.Id, FieldName.Id, Id)
-                    Dim result As Integer = PROCNASA.DataAccess.SqlHelper.ExecuteScalar(SQL, Me.ConnectionString, 0)
-                    Return result
+                    Return PROCNASA.DataAccess.SqlHelper.ExecuteScalar(SQL, Me.ConnectionString, 0)
                 End If
             Catch ex As Exception
                 Throw New Exception(ex.Message)

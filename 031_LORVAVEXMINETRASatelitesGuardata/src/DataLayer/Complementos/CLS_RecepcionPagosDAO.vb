@@ -935,8 +935,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.OperacionBookId, .OperacionBookId, multiBOOKS_HEADER_FIELDS.OperacionBookId_FIELDTYPE))
                 End With
                 'Hacemos la inserción.
-                Dim result As Integer = Functions.InsertinBook(m_BookName, fv, Nothing, ConnectionString)
-                Return result
+                Return Functions.InsertinBook(m_BookName, fv, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -984,8 +983,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
 
                 End With
                 'Hacemos la inserción.
-                Dim result As Integer = Functions.InsertinBook(m_BookName2, fv, Nothing, ConnectionString)
-                Return result
+                Return Functions.InsertinBook(m_BookName2, fv, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1044,8 +1042,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.GranTotal, .GranTotal, multiBOOKS_HEADER_FIELDS.GranTotal_FIELDTYPE))
                 End With
                 'Hacemos la inserción.
-                Dim result As Integer = Functions.InsertinBook(m_BookName3, fv, Nothing, ConnectionString)
-                Return result
+                Return Functions.InsertinBook(m_BookName3, fv, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1071,8 +1068,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.PropinaInsoluto, .PropinaInsoluto, multiBOOKS_HEADER_FIELDS.PropinaInsoluto_FIELDTYPE))
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.GranTotal, .GranTotal, multiBOOKS_HEADER_FIELDS.GranTotal_FIELDTYPE))
                 End With
-                Dim result As Integer = Functions.UpdateinBook(m_BookName3, fv, Nothing, Doc.Id, ConnectionString)
-                Return result
+                Return Functions.UpdateinBook(m_BookName3, fv, Nothing, Doc.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1087,8 +1083,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.OperacionId, .OperacionId, multiBOOKS_HEADER_FIELDS.OperacionId_FIELDTYPE))
                 End With
                 'Hacemos la inserción.
-                Dim result As Integer = Functions.InsertinBook(m_BookName4, fv, Nothing, ConnectionString)
-                Return result
+                Return Functions.InsertinBook(m_BookName4, fv, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1102,8 +1097,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.TotalImpuestosRetenidos, .TotalImpuestosRetenidos, multiBOOKS_HEADER_FIELDS.TotalImpuestosRetenidos_FIELDTYPE))
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.TotalImpuestosTrasladados, .TotalImpuestosTrasladados, multiBOOKS_HEADER_FIELDS.TotalImpuestosTrasladados_FIELDTYPE))
                 End With
-                Dim result As Integer = Functions.UpdateinBook(m_BookName4, fv, Nothing, Impuestos.Id, ConnectionString)
-                Return result
+                Return Functions.UpdateinBook(m_BookName4, fv, Nothing, Impuestos.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1118,8 +1112,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.OperacionId, .OperacionId, multiBOOKS_HEADER_FIELDS.OperacionId_FIELDTYPE))
                 End With
                 'Hacemos la inserción.
-                Dim result As Integer = Functions.InsertinBook(m_BookName5, fv, Nothing, ConnectionString)
-                Return result
+                Return Functions.InsertinBook(m_BookName5, fv, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1133,8 +1126,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.Impuesto, .Impuesto, multiBOOKS_HEADER_FIELDS.Impuesto_FIELDTYPE))
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.Importe, .Importe, multiBOOKS_HEADER_FIELDS.Importe_FIELDTYPE))
                 End With
-                Dim result As Integer = Functions.UpdateinBook(m_BookName5, fv, Nothing, Retencion.Id, ConnectionString)
-                Return result
+                Return Functions.UpdateinBook(m_BookName5, fv, Nothing, Retencion.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1151,8 +1143,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.OperacionId, .OperacionId, multiBOOKS_HEADER_FIELDS.OperacionId_FIELDTYPE))
                 End With
                 'Hacemos la inserción.
-                Dim result As Integer = Functions.InsertinBook(m_BookName6, fv, Nothing, ConnectionString)
-                Return result
+                Return Functions.InsertinBook(m_BookName6, fv, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1168,8 +1159,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.TasaOCuota, .TasaOCuota, multiBOOKS_HEADER_FIELDS.TasaOCuota_FIELDTYPE))
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.Importe, .Importe, multiBOOKS_HEADER_FIELDS.Importe_FIELDTYPE))
                 End With
-                Dim result As Integer = Functions.UpdateinBook(m_BookName6, fv, Nothing, Traslado.Id, ConnectionString)
-                Return result
+                Return Functions.UpdateinBook(m_BookName6, fv, Nothing, Traslado.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1205,8 +1195,7 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Guardata.Core.DataLayer.Complementos
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.TipoCambioDR, .TipoCambioDR, multiBOOKS_HEADER_FIELDS.TipoCambioDR_FIELDTYPE))
                     fv.Add(New CLS_FieldValues(multiBOOKS_HEADER_FIELDS.NumParcialidad, .NumParcialidad, multiBOOKS_HEADER_FIELDS.NumParcialidad_FIELDTYPE))
                 End With
-                Dim result As Integer = Functions.UpdateinBook(m_BookName3, fv, Nothing, DocId, ConnectionString)
-                Return result
+                Return Functions.UpdateinBook(m_BookName3, fv, Nothing, DocId, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try

@@ -231,8 +231,7 @@ Public Class CLS_ValesDeDespensa_DAL
 
     Public Function Delete(ByVal Id As Integer) As Integer
         Dim SQLString As String = String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1}; SELECT @@RowCount ", HeaderTableName, Id)
-        Dim Result As Integer = CInt(SqlHelper.ExecuteScalar(SQLString, ConnectionString))
-        Return Result
+        Return CInt(SqlHelper.ExecuteScalar(SQLString, ConnectionString))
     End Function
 
 
