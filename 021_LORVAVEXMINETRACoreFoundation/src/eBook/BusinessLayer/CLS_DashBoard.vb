@@ -725,8 +725,8 @@ Public Class CLS_DashBoard
                         ' the level into one row per child found in the workspace table.
                         Case "ELIMINADO"
                             Dim nivel_d_dt6 As DataTable = Me.GetNivelDLike(config.C100.Trim, config.D100.Trim, initial_presentation_ds, stored_procedure_ds, initial_presentation)
-                            Dim text2 As String = CStr(IIf(config.Encabezado.Trim <> String.Empty, config.Encabezado.Trim, config.CNivelD.Trim))
-                            Me.BuildText(config.CNivelD.Trim, text2, config.Departamento.Trim, nivel_d_dt6, initial_presentation_ds, stored_procedure_ds)
+                            Dim encabezado As String = CStr(IIf(config.Encabezado.Trim <> String.Empty, config.Encabezado.Trim, config.CNivelD.Trim))
+                            Me.BuildText(config.CNivelD.Trim, encabezado, config.Departamento.Trim, nivel_d_dt6, initial_presentation_ds, stored_procedure_ds)
                         ' MENU and REP rows are always printed, whatever Print_Row says, and never
                         ' fill the Crystal or account columns. MENU adds the level into the
                         ' running total; REP subtracts it.
@@ -1084,11 +1084,11 @@ Public Class CLS_DashBoard
         Dim table As DataTable
         Dim strArray As String()
         Dim schema As DataTable
-        Dim str As String = String.Empty
-        Dim str3 As String
+        Dim whereString As String = String.Empty
+        Dim selectString As String
         Dim column As DataColumn
         Dim typeName As String = String.Empty
-        str3 = String.Empty
+        selectString = String.Empty
         Try
             If nivel_d.Trim <> String.Empty Then
                 strArray = Split(nivel_d, GLOBAL_PC_SEPARATOR, -1, CompareMethod.Binary)
@@ -1113,9 +1113,9 @@ Public Class CLS_DashBoard
                             ' String and DateTime columns get a quoted literal. Other types go
                             ' through SqlNumber, which quotes anything IsNumeric rejects.
                             If (typeName = "System.String") Or (typeName = "System.DateTime") Then
-                                str = str & IIf(str.Trim <> String.Empty, " AND " & Me.LevelColumns(i).ColumnName.Trim & " = " & SqlString(strArray(i).Trim), Me.LevelColumns(i).ColumnName.Trim & " = " & SqlString(strArray(i).Trim))
+                                whereString = whereString & IIf(whereString.Trim <> String.Empty, " AND " & Me.LevelColumns(i).ColumnName.Trim & " = " & SqlString(strArray(i).Trim), Me.LevelColumns(i).ColumnName.Trim & " = " & SqlString(strArray(i).Trim))
                             Else
-                                str = str & IIf(str.Trim <> String.Empty, " AND " & Me.LevelColumns(i).ColumnName.Trim & " = " & SqlNumber(strArray(i).Trim), Me.LevelColumns(i).ColumnName.Trim & " = " & SqlNumber(strArray(i).Trim))
+                                whereString = whereString & IIf(whereString.Trim <> String.Empty, " AND " & Me.LevelColumns(i).ColumnName.Trim & " = " & SqlNumber(strArray(i).Trim), Me.LevelColumns(i).ColumnName.Trim & " = " & SqlNumber(strArray(i).Trim))
                             End If
                         Next
                         ' Only the first department column is used as the department filter, and
@@ -1124,18 +1124,18 @@ Public Class CLS_DashBoard
                             column = schema.Columns(Me.DepartmentColumns(0).ColumnName.Trim)
                             typeName = column.DataType.ToString.Trim
                             If (typeName = "System.String") Or (typeName = "System.DateTime") Then
-                                str = str & IIf(str.Trim <> String.Empty, " AND " & Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlString(departamento.Trim), Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlString(departamento.Trim))
+                                whereString = whereString & IIf(whereString.Trim <> String.Empty, " AND " & Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlString(departamento.Trim), Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlString(departamento.Trim))
                             Else
-                                str = str & IIf(str.Trim <> String.Empty, " AND " & Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlNumber(departamento.Trim), Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlNumber(departamento.Trim))
+                                whereString = whereString & IIf(whereString.Trim <> String.Empty, " AND " & Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlNumber(departamento.Trim), Me.DepartmentColumns(0).ColumnName.Trim & " = " & SqlNumber(departamento.Trim))
                             End If
                         End If
                         ' The header is the last level's code, followed by its description when
                         ' one is configured. For example, with level columns Cta and SubCta and
                         ' description DescSub, it selects SubCta + ' ' + DescSub AS Encabezado.
                         If Me.LevelColumns(Me.LevelColumns.Count - 1).DescriptionColumn.Trim <> String.Empty Then
-                            str3 = str3 & Me.LevelColumns(Me.LevelColumns.Count - 1).ColumnName.Trim & " + ' ' + " & Me.LevelColumns(Me.LevelColumns.Count - 1).DescriptionColumn.Trim & " AS Encabezado"
+                            selectString = selectString & Me.LevelColumns(Me.LevelColumns.Count - 1).ColumnName.Trim & " + ' ' + " & Me.LevelColumns(Me.LevelColumns.Count - 1).DescriptionColumn.Trim & " AS Encabezado"
                         Else
-                            str3 = str3 & Me.LevelColumns(Me.LevelColumns.Count - 1).ColumnName.Trim & " AS Encabezado"
+                            selectString = selectString & Me.LevelColumns(Me.LevelColumns.Count - 1).ColumnName.Trim & " AS Encabezado"
                         End If
                         Dim columnsString As String = String.Empty
                         Dim groupString As String = String.Empty
@@ -1147,17 +1147,17 @@ Public Class CLS_DashBoard
                             columnsString = columnsString & IIf(columnsString.Trim = String.Empty, Me.LevelColumns(c).ColumnName.Trim, " + '-' + " & Me.LevelColumns(c).ColumnName.Trim)
                         Next
                         If columnsString.Trim <> String.Empty Then
-                            str3 = str3 & ", " & columnsString & " AS NivelD"
+                            selectString = selectString & ", " & columnsString & " AS NivelD"
                         End If
                         If Me.LevelColumns(Me.LevelColumns.Count - 1).DescriptionColumn.Trim <> String.Empty Then
                             groupString = groupString & ", " & Me.LevelColumns(Me.LevelColumns.Count - 1).DescriptionColumn.Trim
                         End If
                         For Each column In table.Columns
-                            str3 = str3 & IIf(str3.Trim <> String.Empty, ", SUM(" & column.ColumnName & ") AS " & column.ColumnName, "SUM(" & column.ColumnName & ") AS " & column.ColumnName)
+                            selectString = selectString & IIf(selectString.Trim <> String.Empty, ", SUM(" & column.ColumnName & ") AS " & column.ColumnName, "SUM(" & column.ColumnName & ") AS " & column.ColumnName)
                         Next
                         ' Each data column is summed and grouped by the level columns, so each
                         ' child gives one row.
-                        table = SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT DISTINCT " & str3 & " FROM " & Me.WorkSpace.TableName & " WHERE " & str & " GROUP BY " & groupString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
+                        table = SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT DISTINCT " & selectString & " FROM " & Me.WorkSpace.TableName & " WHERE " & whereString & " GROUP BY " & groupString, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
                         If (Not table Is Nothing) AndAlso (table.Rows.Count > 0) Then
                             For Each resultRow As DataRow In table.Rows
                                 Dim rowTable As DataTable = Me._acumulator.Clone
