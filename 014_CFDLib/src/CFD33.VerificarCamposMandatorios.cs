@@ -85,8 +85,7 @@ namespace CFDLib
 					// This block is entered only when the related list exists, so the null half of
 					// the count check inside can never be true; only an empty list reaches that
 					// entry.
-					bool flag2 = comprobante.CfdiRelacionados != null && comprobante.CfdiRelacionados.CfdiRelacionado != null;
-					if (flag2)
+					if (comprobante.CfdiRelacionados != null && comprobante.CfdiRelacionados.CfdiRelacionado != null)
 					{
 						flag = string.IsNullOrEmpty(comprobante.CfdiRelacionados.TipoRelacion);
 						if (flag)
