@@ -200,11 +200,11 @@ namespace CFDLib
 									flag = (concepto.Impuestos.Traslados != null && concepto.Impuestos.Traslados.Traslado.Count > 0);
 									if (flag)
 									{
-										using (List<Traslado>.Enumerator enumerator2 = concepto.Impuestos.Traslados.Traslado.GetEnumerator())
+										using (List<Traslado>.Enumerator trasladosEnumerator = concepto.Impuestos.Traslados.Traslado.GetEnumerator())
 										{
-											while (enumerator2.MoveNext())
+											while (trasladosEnumerator.MoveNext())
 											{
-												Traslado traslado = enumerator2.Current;
+												Traslado traslado = trasladosEnumerator.Current;
 												flag = (traslado.Base == decimal.Zero);
 												if (flag)
 												{
@@ -229,11 +229,11 @@ namespace CFDLib
 									flag = (concepto.Impuestos.Retenciones != null && concepto.Impuestos.Retenciones.Retencion.Count > 0);
 									if (flag)
 									{
-										using (List<Retencion>.Enumerator enumerator3 = concepto.Impuestos.Retenciones.Retencion.GetEnumerator())
+										using (List<Retencion>.Enumerator retencionesEnumerator = concepto.Impuestos.Retenciones.Retencion.GetEnumerator())
 										{
-											while (enumerator3.MoveNext())
+											while (retencionesEnumerator.MoveNext())
 											{
-												Retencion retencion = enumerator3.Current;
+												Retencion retencion = retencionesEnumerator.Current;
 												flag = (retencion.Base == decimal.Zero);
 												if (flag)
 												{
