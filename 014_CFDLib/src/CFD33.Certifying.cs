@@ -157,7 +157,7 @@ namespace CFDLib
 		{
 			if (!string.IsNullOrEmpty(mensaje))
 			{
-				this.b.Add(mensaje.Trim());
+				this.lista.Add(mensaje.Trim());
 			}
 		}
 

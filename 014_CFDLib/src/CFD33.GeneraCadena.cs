@@ -7,7 +7,7 @@ namespace CFDLib
 	{
 		/// <summary>
 		/// Builds the pipe-style original string from the invoice. Each present field is appended
-		/// in a fixed order through this.a, collected in this.b, and then joined and wrapped. The
+		/// in a fixed order through AgregaMensaje, collected in lista, and then joined and wrapped. The
 		/// result is what gets signed, so reordering fields, adding or dropping one, or changing
 		/// any number format changes the string and therefore the signature. Amounts use a pattern
 		/// derived from CantidadDecimales. Several fields switch to the decimal's own ToString when
@@ -27,40 +27,40 @@ namespace CFDLib
 				// A fresh list is created on every call so fields from an earlier invoice never
 				// carry over. Because the list lives on the instance, two calls on the same
 				// instance must not overlap.
-				this.b = new List<string>();
-				this.a(comprobante.Version);
+				this.lista = new List<string>();
+				this.AgregaMensaje(comprobante.Version);
 				if (comprobante.Serie != null)
 				{
-					this.a(comprobante.Serie);
+					this.AgregaMensaje(comprobante.Serie);
 				}
 				if (comprobante.Folio != null)
 				{
-					this.a(comprobante.Folio.ToString());
+					this.AgregaMensaje(comprobante.Folio.ToString());
 				}
 				// The date is formatted with h.a(1650508847), and then every space becomes 'T' and
 				// every slash becomes '-'. This relies on the output of that pattern; a pattern
 				// producing other separators would pass through unchanged.
 				string text = comprobante.Fecha.ToString(h.a(1650508847)).Replace(' ', 'T').Replace('/', '-');
-				this.a(text);
+				this.AgregaMensaje(text);
 				// FormaPago is left out for the two TipoDeComprobante values h.a(1650491491) and
 				// h.a(1650491483), compared case-insensitively, even when it is filled in.
 				if (!string.IsNullOrEmpty(comprobante.FormaPago) && string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && string.Compare(comprobante.TipoDeComprobante, h.a(1650491483), true) != 0)
 				{
-					this.a(comprobante.FormaPago);
+					this.AgregaMensaje(comprobante.FormaPago);
 				}
-				this.a(comprobante.NoCertificado);
+				this.AgregaMensaje(comprobante.NoCertificado);
 				// With a payment supplement, SubTotal is written with the decimal's own ToString,
 				// which keeps the scale the value already carries (0m gives "0", 0.00m gives
 				// "0.00"). Otherwise the CantidadDecimales format applies.
 				if (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null)
 				{
 					num = comprobante.SubTotal;
-					this.a(num.ToString().Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
 				}
 				else
 				{
 					num = comprobante.SubTotal;
-					this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 				}
 				// Descuento appears only when it is above zero. Zero or negative values produce no
 				// field at all.
@@ -68,16 +68,16 @@ namespace CFDLib
 				if (hasDescuento)
 				{
 					num = comprobante.Descuento;
-					this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 				}
-				this.a(comprobante.Moneda.Trim());
+				this.AgregaMensaje(comprobante.Moneda.Trim());
 				bool hasTipoCambio = comprobante.TipoCambio > 0.0m;
 				if (hasTipoCambio)
 				{
 					// A TipoCambio of exactly 1 uses the h.a(1650492300) pattern. Any other
 					// positive value uses h.a(1650518474). A zero or negative TipoCambio is
 					// omitted entirely.
-					this.a((comprobante.TipoCambio == 1.0m) ? (num = comprobante.TipoCambio).ToString(h.a(1650492300)) : (num = comprobante.TipoCambio).ToString(h.a(1650518474)));
+					this.AgregaMensaje((comprobante.TipoCambio == 1.0m) ? (num = comprobante.TipoCambio).ToString(h.a(1650492300)) : (num = comprobante.TipoCambio).ToString(h.a(1650518474)));
 				}
 				// This is the same split as SubTotal: payments keep the decimal's own scale, and
 				// everything else uses the CantidadDecimales format.
@@ -85,71 +85,71 @@ namespace CFDLib
 				if (flag)
 				{
 					num = comprobante.Total;
-					this.a(num.ToString().Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
 				}
 				else
 				{
 					num = comprobante.Total;
-					this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 				}
-				this.a(comprobante.TipoDeComprobante);
+				this.AgregaMensaje(comprobante.TipoDeComprobante);
 				// MetodoPago follows exactly the same exclusion as FormaPago, so the two fields
 				// appear or disappear together for those invoice types.
 				bool flag2 = !string.IsNullOrEmpty(comprobante.MetodoPago) && string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && string.Compare(comprobante.TipoDeComprobante, h.a(1650491483), true) != 0;
 				if (flag2)
 				{
-					this.a(comprobante.MetodoPago);
+					this.AgregaMensaje(comprobante.MetodoPago);
 				}
-				this.a(comprobante.LugarExpedicion);
+				this.AgregaMensaje(comprobante.LugarExpedicion);
 				bool flag3 = comprobante.Confirmacion != null;
 				if (flag3)
 				{
-					this.a(comprobante.Confirmacion);
+					this.AgregaMensaje(comprobante.Confirmacion);
 				}
 				bool flag4 = comprobante.CfdiRelacionados != null;
 				if (flag4)
 				{
-					this.a(comprobante.CfdiRelacionados.TipoRelacion);
+					this.AgregaMensaje(comprobante.CfdiRelacionados.TipoRelacion);
 					bool flag5 = comprobante.CfdiRelacionados.CfdiRelacionado != null && comprobante.CfdiRelacionados.CfdiRelacionado.Count > 0;
 					if (flag5)
 					{
 						foreach (CFDLib.Entities.Cfd33.CfdiRelacionado item in comprobante.CfdiRelacionados.CfdiRelacionado)
 						{
-							this.a(item.UUID);
+							this.AgregaMensaje(item.UUID);
 						}
 					}
 				}
-				this.a(comprobante.Emisor.Rfc);
+				this.AgregaMensaje(comprobante.Emisor.Rfc);
 				bool flag6 = comprobante.Emisor.Nombre != null;
 				if (flag6)
 				{
-					this.a(comprobante.Emisor.Nombre);
+					this.AgregaMensaje(comprobante.Emisor.Nombre);
 				}
-				this.a(comprobante.Emisor.RegimenFiscal);
-				this.a(comprobante.Receptor.Rfc);
+				this.AgregaMensaje(comprobante.Emisor.RegimenFiscal);
+				this.AgregaMensaje(comprobante.Receptor.Rfc);
 				bool flag7 = comprobante.Receptor.Nombre != null;
 				if (flag7)
 				{
-					this.a(comprobante.Receptor.Nombre);
+					this.AgregaMensaje(comprobante.Receptor.Nombre);
 				}
 				bool flag8 = comprobante.Receptor.ResidenciaFiscal != null;
 				if (flag8)
 				{
-					this.a(comprobante.Receptor.ResidenciaFiscal);
+					this.AgregaMensaje(comprobante.Receptor.ResidenciaFiscal);
 				}
 				bool flag9 = comprobante.Receptor.NumRegIdTrib != null;
 				if (flag9)
 				{
-					this.a(comprobante.Receptor.NumRegIdTrib);
+					this.AgregaMensaje(comprobante.Receptor.NumRegIdTrib);
 				}
-				this.a(comprobante.Receptor.UsoCFDI);
+				this.AgregaMensaje(comprobante.Receptor.UsoCFDI);
 				foreach (CFDLib.Entities.Cfd33.Concepto concepto in comprobante.Conceptos.Concepto)
 				{
-					this.a(concepto.ClaveProdServ);
+					this.AgregaMensaje(concepto.ClaveProdServ);
 					bool flag10 = concepto.NoIdentificacion != null;
 					if (flag10)
 					{
-						this.a(concepto.NoIdentificacion);
+						this.AgregaMensaje(concepto.NoIdentificacion);
 					}
 					// Cantidad is unformatted when either payments or payroll is present. Compare
 					// with Importe below, which stays unformatted only for payments.
@@ -157,31 +157,31 @@ namespace CFDLib
 					if (flag11)
 					{
 						num = concepto.Cantidad;
-						this.a(num.ToString());
+						this.AgregaMensaje(num.ToString());
 					}
 					else
 					{
 						num = concepto.Cantidad;
-						this.a(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 					}
-					this.a(concepto.ClaveUnidad);
+					this.AgregaMensaje(concepto.ClaveUnidad);
 					bool flag12 = concepto.Unidad != null;
 					if (flag12)
 					{
-						this.a(concepto.Unidad);
+						this.AgregaMensaje(concepto.Unidad);
 					}
-					this.a(concepto.Descripcion);
+					this.AgregaMensaje(concepto.Descripcion);
 					// ValorUnitario follows the same payments-or-payroll rule as Cantidad.
 					bool flag13 = comprobante.Complemento != null && (comprobante.Complemento.RecepcionPagos != null || comprobante.Complemento.NominaEntity12 != null);
 					if (flag13)
 					{
 						num = concepto.ValorUnitario;
-						this.a(num.ToString().Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
 					}
 					else
 					{
 						num = concepto.ValorUnitario;
-						this.a(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 					}
 					// Only the payment supplement leaves Importe unformatted. Payroll invoices
 					// still format Importe with CantidadDecimales even though Cantidad and
@@ -190,19 +190,19 @@ namespace CFDLib
 					if (flag14)
 					{
 						num = concepto.Importe;
-						this.a(num.ToString().Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
 					}
 					else
 					{
 						num = concepto.Importe;
-						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					// Item Descuento uses the same rule: only a positive value is written.
 					bool hasDescuentoConcepto = concepto.Descuento > 0.0m;
 					if (hasDescuentoConcepto)
 					{
 						num = concepto.Descuento;
-						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					// Item taxes are skipped entirely for TipoDeComprobante h.a(1650491491), even
 					// if the item carries them. When Traslados or Retenciones is set, its inner
@@ -222,10 +222,10 @@ namespace CFDLib
 								if (flag17)
 								{
 									num = traslado.Base;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
-								this.a(traslado.Impuesto);
-								this.a(traslado.TipoFactor);
+								this.AgregaMensaje(traslado.Impuesto);
+								this.AgregaMensaje(traslado.TipoFactor);
 								// The rate is written when it is positive or when TipoFactor is
 								// anything other than h.a(1650492127). So only that factor with a
 								// zero rate drops the field. A zero rate under any other factor is
@@ -234,7 +234,7 @@ namespace CFDLib
 								if (flag18)
 								{
 									num = traslado.TasaOCuota;
-									this.a(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 								}
 							// Importe is written when it is positive, or when TipoFactor equals
 							// h.a(1650492108) even if Importe is zero. The inner check still
@@ -246,7 +246,7 @@ namespace CFDLib
 									if (flag20)
 									{
 										num = traslado.Importe;
-										this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 								}
 							}
@@ -259,13 +259,13 @@ namespace CFDLib
 								// Retentions always write all five fields, including zero values.
 								// Unlike transfers, none is conditional.
 								num = retencion.Base;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								this.a(retencion.Impuesto);
-								this.a(retencion.TipoFactor);
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(retencion.Impuesto);
+								this.AgregaMensaje(retencion.TipoFactor);
 								num = retencion.TasaOCuota;
-								this.a(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 								num = retencion.Importe;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
@@ -276,13 +276,13 @@ namespace CFDLib
 						{
 							// Customs numbers replace every occurrence of h.a(1650515817) with
 							// h.a(1650513344). NumeroPedimento must be non-null.
-							this.a(informacionAduanera.NumeroPedimento.Replace(h.a(1650515817), h.a(1650513344)));
+							this.AgregaMensaje(informacionAduanera.NumeroPedimento.Replace(h.a(1650515817), h.a(1650513344)));
 						}
 					}
 					bool flag23 = concepto.CuentaPredial != null;
 					if (flag23)
 					{
-						this.a(concepto.CuentaPredial.Numero);
+						this.AgregaMensaje(concepto.CuentaPredial.Numero);
 					}
 					bool flag24 = concepto.ComplementoConcepto != null && concepto.ComplementoConcepto.PorCuentadeTerceros != null;
 					if (flag24)
@@ -291,17 +291,17 @@ namespace CFDLib
 						bool flag25 = !string.IsNullOrEmpty(porCuentadeTerceros.Version);
 						if (flag25)
 						{
-							this.a(porCuentadeTerceros.Version);
+							this.AgregaMensaje(porCuentadeTerceros.Version);
 						}
 						bool flag26 = !string.IsNullOrEmpty(porCuentadeTerceros.RFC);
 						if (flag26)
 						{
-							this.a(porCuentadeTerceros.RFC);
+							this.AgregaMensaje(porCuentadeTerceros.RFC);
 						}
 						bool flag27 = !string.IsNullOrEmpty(porCuentadeTerceros.Nombre);
 						if (flag27)
 						{
-							this.a(porCuentadeTerceros.Nombre);
+							this.AgregaMensaje(porCuentadeTerceros.Nombre);
 						}
 						bool flag28 = porCuentadeTerceros.InformacionFiscalTercero != null;
 						if (flag28)
@@ -309,52 +309,52 @@ namespace CFDLib
 							bool flag29 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Calle);
 							if (flag29)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.Calle);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Calle);
 							}
 							bool flag30 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.NoExterior);
 							if (flag30)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.NoExterior);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.NoExterior);
 							}
 							bool flag31 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.NoInterior);
 							if (flag31)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.NoInterior);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.NoInterior);
 							}
 							bool flag32 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Colonia);
 							if (flag32)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.Colonia);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Colonia);
 							}
 							bool flag33 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Localidad);
 							if (flag33)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.Localidad);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Localidad);
 							}
 							bool flag34 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Referencia);
 							if (flag34)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.Referencia);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Referencia);
 							}
 							bool flag35 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Municipio);
 							if (flag35)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.Municipio);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Municipio);
 							}
 							bool flag36 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Estado);
 							if (flag36)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.Estado);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Estado);
 							}
 							bool flag37 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Pais);
 							if (flag37)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.Pais);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Pais);
 							}
 							bool flag38 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.CodigoPostal);
 							if (flag38)
 							{
-								this.a(porCuentadeTerceros.InformacionFiscalTercero.CodigoPostal);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.CodigoPostal);
 							}
 						}
 						bool flag39 = porCuentadeTerceros.InformacionAduanera != null;
@@ -363,19 +363,19 @@ namespace CFDLib
 							bool flag40 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionAduanera.Numero);
 							if (flag40)
 							{
-								this.a(porCuentadeTerceros.InformacionAduanera.Numero);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionAduanera.Numero);
 							}
 							// A default DateTime counts as absent, so an unset date adds no field
 							// rather than writing the minimum date.
 							bool flag41 = porCuentadeTerceros.InformacionAduanera.Fecha != default(DateTime);
 							if (flag41)
 							{
-								this.a(porCuentadeTerceros.InformacionAduanera.Fecha.ToString(h.a(1650513384)));
+								this.AgregaMensaje(porCuentadeTerceros.InformacionAduanera.Fecha.ToString(h.a(1650513384)));
 							}
 							bool flag42 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionAduanera.Aduana);
 							if (flag42)
 							{
-								this.a(porCuentadeTerceros.InformacionAduanera.Aduana);
+								this.AgregaMensaje(porCuentadeTerceros.InformacionAduanera.Aduana);
 							}
 						}
 						bool flag43 = porCuentadeTerceros.Parte != null && porCuentadeTerceros.Parte.Count > 0;
@@ -391,19 +391,19 @@ namespace CFDLib
 										bool flag45 = !string.IsNullOrEmpty(informacionAduanera2.Numero);
 										if (flag45)
 										{
-											this.a(informacionAduanera2.Numero);
+											this.AgregaMensaje(informacionAduanera2.Numero);
 										}
 										// The same default-date rule applies to customs entries of
 										// each third-party part.
 										bool flag46 = informacionAduanera2.Fecha != default(DateTime);
 										if (flag46)
 										{
-											this.a(informacionAduanera2.Fecha.ToString(h.a(1650513384)));
+											this.AgregaMensaje(informacionAduanera2.Fecha.ToString(h.a(1650513384)));
 										}
 										bool flag47 = !string.IsNullOrEmpty(informacionAduanera2.Aduana);
 										if (flag47)
 										{
-											this.a(informacionAduanera2.Aduana);
+											this.AgregaMensaje(informacionAduanera2.Aduana);
 										}
 									}
 								}
@@ -412,7 +412,7 @@ namespace CFDLib
 						bool flag48 = porCuentadeTerceros.CuentaPredial != null && !string.IsNullOrEmpty(porCuentadeTerceros.CuentaPredial.Numero);
 						if (flag48)
 						{
-							this.a(porCuentadeTerceros.CuentaPredial.Numero);
+							this.AgregaMensaje(porCuentadeTerceros.CuentaPredial.Numero);
 						}
 						bool flag49 = porCuentadeTerceros.Impuestos != null;
 						if (flag49)
@@ -425,9 +425,9 @@ namespace CFDLib
 									// The retention tax is written as the enum member name.
 									// Enum.GetName returns null for a value that is not a defined
 									// member.
-									this.a(Enum.GetName(typeof(CFDLib.Enumerations.enumImpuestoRetencion), retencion2.Impuesto));
+									this.AgregaMensaje(Enum.GetName(typeof(CFDLib.Enumerations.enumImpuestoRetencion), retencion2.Impuesto));
 									num = retencion2.Importe;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 							bool flag51 = porCuentadeTerceros.Impuestos.Traslados != null;
@@ -438,7 +438,7 @@ namespace CFDLib
 									bool flag52 = !string.IsNullOrEmpty(traslado2.Impuesto);
 									if (flag52)
 									{
-										this.a(traslado2.Impuesto);
+										this.AgregaMensaje(traslado2.Impuesto);
 									}
 									// Third-party transfers write the rate with the money format,
 									// not the rate pattern used for invoice transfers. Zero rate
@@ -447,13 +447,13 @@ namespace CFDLib
 									if (flag53)
 									{
 										num = traslado2.Tasa;
-										this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 									bool flag54 = traslado2.Importe > 0.0m;
 									if (flag54)
 									{
 										num = traslado2.Importe;
-										this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 								}
 							}
@@ -464,35 +464,35 @@ namespace CFDLib
 					{
 						foreach (CFDLib.Entities.Cfd33.Parte parte2 in concepto.Parte)
 						{
-							this.a(parte2.ClaveProdServ);
+							this.AgregaMensaje(parte2.ClaveProdServ);
 							bool flag56 = parte2.NoIdentificacion != null;
 							if (flag56)
 							{
-								this.a(parte2.NoIdentificacion);
+								this.AgregaMensaje(parte2.NoIdentificacion);
 							}
 							// Part quantity is a double and is formatted with h.a(1650518474),
 							// with no separator removal, unlike decimal quantities elsewhere.
 							double cantidadParte = parte2.Cantidad;
-							this.a(cantidadParte.ToString(h.a(1650518474)));
+							this.AgregaMensaje(cantidadParte.ToString(h.a(1650518474)));
 							bool flag57 = parte2.Unidad != null;
 							if (flag57)
 							{
-								this.a(parte2.Unidad);
+								this.AgregaMensaje(parte2.Unidad);
 							}
-							this.a(parte2.Descripcion);
+							this.AgregaMensaje(parte2.Descripcion);
 							// Part ValorUnitario and Importe are written only when positive, so a
 							// zero-priced part omits both.
 							bool flag58 = parte2.ValorUnitario > 0.0m;
 							if (flag58)
 							{
 								num = parte2.ValorUnitario;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag59 = parte2.Importe > 0.0m;
 							if (flag59)
 							{
 								num = parte2.Importe;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag60 = parte2.InformacionAduanera != null && parte2.InformacionAduanera.Count > 0;
 							if (flag60)
@@ -501,7 +501,7 @@ namespace CFDLib
 								{
 									// Part-level customs numbers get the same replacement as
 									// item-level ones.
-									this.a(informacionAduanera3.NumeroPedimento.Replace(h.a(1650515817), h.a(1650513344)));
+									this.AgregaMensaje(informacionAduanera3.NumeroPedimento.Replace(h.a(1650515817), h.a(1650513344)));
 								}
 							}
 						}
@@ -517,9 +517,9 @@ namespace CFDLib
 					{
 						foreach (CFDLib.Entities.Cfd33.Retencion retencion3 in comprobante.Impuestos.Retenciones.Retencion)
 						{
-							this.a(retencion3.Impuesto);
+							this.AgregaMensaje(retencion3.Impuesto);
 							num = retencion3.Importe;
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 					}
 					// The retention total is written only when it is positive, while individual
@@ -528,15 +528,15 @@ namespace CFDLib
 					if (hasTotalRetenidos)
 					{
 						num = comprobante.Impuestos.TotalImpuestosRetenidos;
-						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					bool flag63 = comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null;
 					if (flag63)
 					{
 						foreach (CFDLib.Entities.Cfd33.Traslado traslado3 in comprobante.Impuestos.Traslados.Traslado)
 						{
-							this.a(traslado3.Impuesto);
-							this.a(traslado3.TipoFactor);
+							this.AgregaMensaje(traslado3.Impuesto);
+							this.AgregaMensaje(traslado3.TipoFactor);
 							// This is the same rule as for item-level transfers: the rate is
 							// skipped only when it is zero and TipoFactor equals h.a(1650492127).
 							// Importe below is always written.
@@ -544,10 +544,10 @@ namespace CFDLib
 							if (flag64)
 							{
 								num = traslado3.TasaOCuota;
-								this.a(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 							}
 							num = traslado3.Importe;
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 					}
 					// The transfer total is written whenever the transfer list is non-empty, even
@@ -557,7 +557,7 @@ namespace CFDLib
 					if (flag65)
 					{
 						num = comprobante.Impuestos.TotalImpuestosTraslados;
-						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 				}
 				bool flag66 = comprobante.Complemento != null && comprobante.Complemento.ImpuestosLocales != null;
@@ -609,18 +609,18 @@ namespace CFDLib
 					bool flag71 = comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones != null || comprobante.Complemento.ImpuestosLocales.TotaldeTraslados != null;
 					if (flag71)
 					{
-						this.a(comprobante.Complemento.ImpuestosLocales.Version);
+						this.AgregaMensaje(comprobante.Complemento.ImpuestosLocales.Version);
 						bool flag72 = comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones != null;
 						if (flag72)
 						{
 							double totalRetenciones = comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones.Value;
-							this.a(totalRetenciones.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(totalRetenciones.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 						}
 						bool flag73 = comprobante.Complemento.ImpuestosLocales.TotaldeTraslados != null;
 						if (flag73)
 						{
 							double totalTraslados = comprobante.Complemento.ImpuestosLocales.TotaldeTraslados.Value;
-							this.a(totalTraslados.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(totalTraslados.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 						}
 						bool flag74 = comprobante.Complemento.ImpuestosLocales.RetencionesLocales != null && comprobante.Complemento.ImpuestosLocales.RetencionesLocales.Count > 0;
 						if (flag74)
@@ -634,11 +634,11 @@ namespace CFDLib
 								bool flag75 = !string.IsNullOrEmpty(retencionLocalEntity2.ImpLocRetenido) && retencionLocalEntity2.Importe > 0.0;
 								if (flag75)
 								{
-									this.a(retencionLocalEntity2.ImpLocRetenido);
+									this.AgregaMensaje(retencionLocalEntity2.ImpLocRetenido);
 									double valorRetencion = retencionLocalEntity2.TasadeRetencion;
-									this.a(valorRetencion.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(valorRetencion.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 									valorRetencion = retencionLocalEntity2.Importe;
-									this.a(valorRetencion.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(valorRetencion.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -653,11 +653,11 @@ namespace CFDLib
 								bool flag77 = !string.IsNullOrEmpty(trasladoLocalEntity2.ImpLocTrasladado) && trasladoLocalEntity2.Importe > 0.0;
 								if (flag77)
 								{
-									this.a(trasladoLocalEntity2.ImpLocTrasladado);
+									this.AgregaMensaje(trasladoLocalEntity2.ImpLocTrasladado);
 									double valorTraslado = trasladoLocalEntity2.TasadeTraslado;
-									this.a(valorTraslado.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(valorTraslado.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 									valorTraslado = trasladoLocalEntity2.Importe;
-									this.a(valorTraslado.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(valorTraslado.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -672,39 +672,39 @@ namespace CFDLib
 					bool flag79 = !string.IsNullOrEmpty(complementoDetallista.documentStructureVersion);
 					if (flag79)
 					{
-						this.a(complementoDetallista.documentStructureVersion);
+						this.AgregaMensaje(complementoDetallista.documentStructureVersion);
 					}
 					bool flag80 = !string.IsNullOrEmpty(complementoDetallista.referenceIdentification);
 					if (flag80)
 					{
-						this.a(complementoDetallista.referenceIdentification);
+						this.AgregaMensaje(complementoDetallista.referenceIdentification);
 					}
-					this.a(complementoDetallista.referenceDate.ToString(h.a(1650513384)));
+					this.AgregaMensaje(complementoDetallista.referenceDate.ToString(h.a(1650513384)));
 					bool flag81 = !string.IsNullOrEmpty(complementoDetallista.glnBuyer);
 					if (flag81)
 					{
-						this.a(complementoDetallista.glnBuyer);
+						this.AgregaMensaje(complementoDetallista.glnBuyer);
 					}
 					bool flag82 = !string.IsNullOrEmpty(complementoDetallista.glnOfSeller);
 					if (flag82)
 					{
-						this.a(complementoDetallista.glnOfSeller);
+						this.AgregaMensaje(complementoDetallista.glnOfSeller);
 					}
 					bool flag83 = !string.IsNullOrEmpty(complementoDetallista.alternatePartyIdentification);
 					if (flag83)
 					{
-						this.a(complementoDetallista.alternatePartyIdentification);
+						this.AgregaMensaje(complementoDetallista.alternatePartyIdentification);
 					}
 					double montoDetallista = complementoDetallista.amountTotalAmount;
-					this.a(montoDetallista.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(montoDetallista.ToString(format).Replace(h.a(1650513307), string.Empty));
 					bool flag84 = !string.IsNullOrEmpty(complementoDetallista.specialServicesTypeOfTotalAllowanceCharge);
 					if (flag84)
 					{
-						this.a(complementoDetallista.specialServicesTypeOfTotalAllowanceCharge);
+						this.AgregaMensaje(complementoDetallista.specialServicesTypeOfTotalAllowanceCharge);
 					}
 					// amountOfTotalAllowanceCharge is always written, including zero.
 					montoDetallista = complementoDetallista.amountOfTotalAllowanceCharge;
-					this.a(montoDetallista.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(montoDetallista.ToString(format).Replace(h.a(1650513307), string.Empty));
 				}
 				// The payment supplement is emitted only when Pagos has at least one entry. With
 				// an empty list, even its Version is left out.
@@ -714,24 +714,24 @@ namespace CFDLib
 					bool flag86 = !string.IsNullOrEmpty(comprobante.Complemento.RecepcionPagos.Version);
 					if (flag86)
 					{
-						this.a(comprobante.Complemento.RecepcionPagos.Version);
+						this.AgregaMensaje(comprobante.Complemento.RecepcionPagos.Version);
 					}
 					foreach (CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago pago in comprobante.Complemento.RecepcionPagos.Pagos)
 					{
 						bool flag87 = !string.IsNullOrEmpty(pago.FechaPago);
 						if (flag87)
 						{
-							this.a(pago.FechaPago);
+							this.AgregaMensaje(pago.FechaPago);
 						}
 						bool flag88 = !string.IsNullOrEmpty(pago.FormaDePagoP);
 						if (flag88)
 						{
-							this.a(pago.FormaDePagoP);
+							this.AgregaMensaje(pago.FormaDePagoP);
 						}
 						bool flag89 = !string.IsNullOrEmpty(pago.MonedaP);
 						if (flag89)
 						{
-							this.a(pago.MonedaP);
+							this.AgregaMensaje(pago.MonedaP);
 						}
 						bool flag90 = !string.IsNullOrEmpty(pago.TipoCambioP);
 						if (flag90)
@@ -742,63 +742,63 @@ namespace CFDLib
 							// below. Parsing "20.5" and formatting it gives the same value in the
 							// configured pattern.
 							num = Convert.ToDecimal(pago.TipoCambioP);
-							this.a(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
+							this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
 						}
 						bool flag91 = !string.IsNullOrEmpty(pago.Monto);
 						if (flag91)
 						{
 							num = Convert.ToDecimal(pago.Monto);
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 						}
 						bool flag92 = !string.IsNullOrEmpty(pago.NumOperacion);
 						if (flag92)
 						{
-							this.a(pago.NumOperacion);
+							this.AgregaMensaje(pago.NumOperacion);
 						}
 						bool flag93 = !string.IsNullOrEmpty(pago.RfcEmisorCtaOrd);
 						if (flag93)
 						{
-							this.a(pago.RfcEmisorCtaOrd);
+							this.AgregaMensaje(pago.RfcEmisorCtaOrd);
 						}
 						bool flag94 = !string.IsNullOrEmpty(pago.NomBancoOrdExt);
 						if (flag94)
 						{
-							this.a(pago.NomBancoOrdExt);
+							this.AgregaMensaje(pago.NomBancoOrdExt);
 						}
 						bool flag95 = !string.IsNullOrEmpty(pago.CtaOrdenante);
 						if (flag95)
 						{
-							this.a(pago.CtaOrdenante);
+							this.AgregaMensaje(pago.CtaOrdenante);
 						}
 						bool flag96 = !string.IsNullOrEmpty(pago.RfcEmisorCtaBen);
 						if (flag96)
 						{
-							this.a(pago.RfcEmisorCtaBen);
+							this.AgregaMensaje(pago.RfcEmisorCtaBen);
 						}
 						bool flag97 = !string.IsNullOrEmpty(pago.CtaBeneficiario);
 						if (flag97)
 						{
-							this.a(pago.CtaBeneficiario);
+							this.AgregaMensaje(pago.CtaBeneficiario);
 						}
 						bool flag98 = !string.IsNullOrEmpty(pago.TipoCadPago);
 						if (flag98)
 						{
-							this.a(pago.TipoCadPago);
+							this.AgregaMensaje(pago.TipoCadPago);
 						}
 						bool flag99 = !string.IsNullOrEmpty(pago.CertPago);
 						if (flag99)
 						{
-							this.a(pago.CertPago);
+							this.AgregaMensaje(pago.CertPago);
 						}
 						bool flag100 = !string.IsNullOrEmpty(pago.CadPago);
 						if (flag100)
 						{
-							this.a(pago.CadPago);
+							this.AgregaMensaje(pago.CadPago);
 						}
 						bool flag101 = !string.IsNullOrEmpty(pago.SelloPago);
 						if (flag101)
 						{
-							this.a(pago.SelloPago);
+							this.AgregaMensaje(pago.SelloPago);
 						}
 						bool flag102 = pago.Documentos != null;
 						if (flag102)
@@ -808,38 +808,38 @@ namespace CFDLib
 								bool flag103 = !string.IsNullOrEmpty(doctoRelacionado.IdDocumento);
 								if (flag103)
 								{
-									this.a(doctoRelacionado.IdDocumento);
+									this.AgregaMensaje(doctoRelacionado.IdDocumento);
 								}
 								bool flag104 = !string.IsNullOrEmpty(doctoRelacionado.Serie);
 								if (flag104)
 								{
-									this.a(doctoRelacionado.Serie);
+									this.AgregaMensaje(doctoRelacionado.Serie);
 								}
 								bool flag105 = !string.IsNullOrEmpty(doctoRelacionado.Folio);
 								if (flag105)
 								{
-									this.a(doctoRelacionado.Folio);
+									this.AgregaMensaje(doctoRelacionado.Folio);
 								}
 								bool flag106 = !string.IsNullOrEmpty(doctoRelacionado.MonedaDR);
 								if (flag106)
 								{
-									this.a(doctoRelacionado.MonedaDR);
+									this.AgregaMensaje(doctoRelacionado.MonedaDR);
 								}
 								bool flag107 = !string.IsNullOrEmpty(doctoRelacionado.TipoCambioDR);
 								if (flag107)
 								{
 									num = Convert.ToDecimal(doctoRelacionado.TipoCambioDR);
-									this.a(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
+									this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 								bool flag108 = !string.IsNullOrEmpty(doctoRelacionado.MetodoDePagoDR);
 								if (flag108)
 								{
-									this.a(doctoRelacionado.MetodoDePagoDR);
+									this.AgregaMensaje(doctoRelacionado.MetodoDePagoDR);
 								}
 								bool flag109 = !string.IsNullOrEmpty(doctoRelacionado.NumParcialidad);
 								if (flag109)
 								{
-									this.a(doctoRelacionado.NumParcialidad);
+									this.AgregaMensaje(doctoRelacionado.NumParcialidad);
 								}
 								bool flag110 = !string.IsNullOrEmpty(doctoRelacionado.ImpSaldoAnt);
 								if (flag110)
@@ -847,19 +847,19 @@ namespace CFDLib
 									// ImpSaldoAnt, ImpPagado and ImpSaldoInsoluto are re-parsed
 									// and formatted with CantidadDecimales, then trimmed.
 									num = Convert.ToDecimal(doctoRelacionado.ImpSaldoAnt);
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 								bool flag111 = !string.IsNullOrEmpty(doctoRelacionado.ImpPagado);
 								if (flag111)
 								{
 									num = Convert.ToDecimal(doctoRelacionado.ImpPagado);
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 								bool flag112 = !string.IsNullOrEmpty(doctoRelacionado.ImpSaldoInsoluto);
 								if (flag112)
 								{
 									num = Convert.ToDecimal(doctoRelacionado.ImpSaldoInsoluto);
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 							}
 						}
@@ -874,12 +874,12 @@ namespace CFDLib
 								bool flag114 = !string.IsNullOrEmpty(cls_Impuestos.TotalImpuestosRetenidos);
 								if (flag114)
 								{
-									this.a(cls_Impuestos.TotalImpuestosRetenidos);
+									this.AgregaMensaje(cls_Impuestos.TotalImpuestosRetenidos);
 								}
 								bool flag115 = !string.IsNullOrEmpty(cls_Impuestos.TotalImpuestosTrasladados);
 								if (flag115)
 								{
-									this.a(cls_Impuestos.TotalImpuestosTrasladados);
+									this.AgregaMensaje(cls_Impuestos.TotalImpuestosTrasladados);
 								}
 								bool flag116 = cls_Impuestos.Retenciones != null;
 								if (flag116)
@@ -889,12 +889,12 @@ namespace CFDLib
 										bool flag117 = !string.IsNullOrEmpty(retencion4.Impuesto);
 										if (flag117)
 										{
-											this.a(retencion4.Impuesto);
+											this.AgregaMensaje(retencion4.Impuesto);
 										}
 										bool flag118 = !string.IsNullOrEmpty(retencion4.Importe);
 										if (flag118)
 										{
-											this.a(retencion4.Importe);
+											this.AgregaMensaje(retencion4.Importe);
 										}
 									}
 								}
@@ -906,22 +906,22 @@ namespace CFDLib
 										bool flag120 = !string.IsNullOrEmpty(traslado4.Impuesto);
 										if (flag120)
 										{
-											this.a(traslado4.Impuesto);
+											this.AgregaMensaje(traslado4.Impuesto);
 										}
 										bool flag121 = !string.IsNullOrEmpty(traslado4.TipoFactor);
 										if (flag121)
 										{
-											this.a(traslado4.TipoFactor);
+											this.AgregaMensaje(traslado4.TipoFactor);
 										}
 										bool flag122 = !string.IsNullOrEmpty(traslado4.TasaOCuota);
 										if (flag122)
 										{
-											this.a(traslado4.TasaOCuota);
+											this.AgregaMensaje(traslado4.TasaOCuota);
 										}
 										bool flag123 = !string.IsNullOrEmpty(traslado4.Importe);
 										if (flag123)
 										{
-											this.a(traslado4.Importe);
+											this.AgregaMensaje(traslado4.Importe);
 										}
 									}
 								}
@@ -942,52 +942,52 @@ namespace CFDLib
 						bool flag125 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Version);
 						if (flag125)
 						{
-							this.a(cls_ComercioExteriorEntity.Version);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Version);
 						}
 						bool flag126 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.MotivoTraslado);
 						if (flag126)
 						{
-							this.a(cls_ComercioExteriorEntity.MotivoTraslado);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.MotivoTraslado);
 						}
 						bool flag127 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.TipoOperacion);
 						if (flag127)
 						{
-							this.a(cls_ComercioExteriorEntity.TipoOperacion);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.TipoOperacion);
 						}
 						bool flag128 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.ClaveDePedimento);
 						if (flag128)
 						{
-							this.a(cls_ComercioExteriorEntity.ClaveDePedimento);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.ClaveDePedimento);
 						}
 						bool flag129 = cls_ComercioExteriorEntity.CertificadoOrigen != null;
 						if (flag129)
 						{
-							this.a(cls_ComercioExteriorEntity.CertificadoOrigen.ToString());
+							this.AgregaMensaje(cls_ComercioExteriorEntity.CertificadoOrigen.ToString());
 						}
 						bool flag130 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.NumCertificadoOrigen);
 						if (flag130)
 						{
-							this.a(cls_ComercioExteriorEntity.NumCertificadoOrigen);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.NumCertificadoOrigen);
 						}
 						bool flag131 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.NumeroExportadorConfiable);
 						if (flag131)
 						{
-							this.a(cls_ComercioExteriorEntity.NumeroExportadorConfiable);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.NumeroExportadorConfiable);
 						}
 						bool flag132 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Incoterm);
 						if (flag132)
 						{
-							this.a(cls_ComercioExteriorEntity.Incoterm);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Incoterm);
 						}
 						bool flag133 = cls_ComercioExteriorEntity.Subdivision != null;
 						if (flag133)
 						{
-							this.a(cls_ComercioExteriorEntity.Subdivision.ToString());
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Subdivision.ToString());
 						}
 						bool flag134 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Observaciones);
 						if (flag134)
 						{
-							this.a(cls_ComercioExteriorEntity.Observaciones);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Observaciones);
 						}
 						// TipoCambioUSD is written with the decimal's own ToString when it is
 						// non-zero, so its stored scale decides the digits.
@@ -995,68 +995,68 @@ namespace CFDLib
 						if (flag135)
 						{
 							num = cls_ComercioExteriorEntity.TipoCambioUSD;
-							this.a(num.ToString());
+							this.AgregaMensaje(num.ToString());
 						}
 						// TotalUSD is always written with h.a(1650513407), even when zero.
 						num = cls_ComercioExteriorEntity.TotalUSD;
-						this.a(num.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
+						this.AgregaMensaje(num.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
 						// Emisor and its Domicilio are dereferenced unconditionally, so both must
 						// be non-null. The same applies to Receptor, Destinatario, their
 						// Domicilio, Mercancias and each DescripcionesEspecificas.
 						bool flag136 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Curp);
 						if (flag136)
 						{
-							this.a(cls_ComercioExteriorEntity.Emisor.Curp);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Emisor.Curp);
 						}
 						bool flag137 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Calle);
 						if (flag137)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Calle.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Calle.Trim(), h.a(1650513344)));
 						}
 						bool flag138 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroExterior);
 						if (flag138)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
 						}
 						bool flag139 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroInterior);
 						if (flag139)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
 						}
 						bool flag140 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Colonia);
 						if (flag140)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Colonia.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Colonia.Trim(), h.a(1650513344)));
 						}
 						bool flag141 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Localidad);
 						if (flag141)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Localidad.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Localidad.Trim(), h.a(1650513344)));
 						}
 						bool flag142 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Referencia);
 						if (flag142)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Referencia.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Referencia.Trim(), h.a(1650513344)));
 						}
 						bool flag143 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Municipio);
 						if (flag143)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Municipio.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Municipio.Trim(), h.a(1650513344)));
 						}
 						bool flag144 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Estado);
 						if (flag144)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Estado.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Estado.Trim(), h.a(1650513344)));
 						}
 						bool flag145 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Pais);
 						if (flag145)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Pais.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Pais.Trim(), h.a(1650513344)));
 						}
 						bool flag146 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.CodigoPostal);
 						if (flag146)
 						{
-							this.a(cls_ComercioExteriorEntity.Emisor.Domicilio.CodigoPostal);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Emisor.Domicilio.CodigoPostal);
 						}
 						// The block is entered unless the ID is exactly the empty string, so a
 						// null ID still enters. The inner null-or-empty check then skips it.
@@ -1066,140 +1066,140 @@ namespace CFDLib
 							bool flag148 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib);
 							if (flag148)
 							{
-								this.a(cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib);
+								this.AgregaMensaje(cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib);
 							}
 							bool flag149 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Propietario.ResidenciaFiscal);
 							if (flag149)
 							{
-								this.a(cls_ComercioExteriorEntity.Propietario.ResidenciaFiscal);
+								this.AgregaMensaje(cls_ComercioExteriorEntity.Propietario.ResidenciaFiscal);
 							}
 						}
 						bool flag150 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.NumRegIdTrib);
 						if (flag150)
 						{
-							this.a(cls_ComercioExteriorEntity.Receptor.NumRegIdTrib);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Receptor.NumRegIdTrib);
 						}
 						bool flag151 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Calle);
 						if (flag151)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Calle.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Calle.Trim(), h.a(1650513344)));
 						}
 						bool flag152 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroExterior);
 						if (flag152)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
 						}
 						bool flag153 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroInterior);
 						if (flag153)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
 						}
 						bool flag154 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Colonia);
 						if (flag154)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Colonia.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Colonia.Trim(), h.a(1650513344)));
 						}
 						bool flag155 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Localidad);
 						if (flag155)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Localidad.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Localidad.Trim(), h.a(1650513344)));
 						}
 						bool flag156 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Referencia);
 						if (flag156)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Referencia.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Referencia.Trim(), h.a(1650513344)));
 						}
 						bool flag157 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Municipio);
 						if (flag157)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Municipio.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Municipio.Trim(), h.a(1650513344)));
 						}
 						bool flag158 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Estado);
 						if (flag158)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Estado.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Estado.Trim(), h.a(1650513344)));
 						}
 						bool flag159 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Pais);
 						if (flag159)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Pais.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Pais.Trim(), h.a(1650513344)));
 						}
 						bool flag160 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.CodigoPostal);
 						if (flag160)
 						{
-							this.a(cls_ComercioExteriorEntity.Receptor.Domicilio.CodigoPostal);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Receptor.Domicilio.CodigoPostal);
 						}
 						bool flag161 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.NumRegIdTrib);
 						if (flag161)
 						{
-							this.a(cls_ComercioExteriorEntity.Destinatario.NumRegIdTrib);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Destinatario.NumRegIdTrib);
 						}
 						bool flag162 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Nombre);
 						if (flag162)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Nombre.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Nombre.Trim(), h.a(1650513344)));
 						}
 						bool flag163 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Calle);
 						if (flag163)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Calle.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Calle.Trim(), h.a(1650513344)));
 						}
 						bool flag164 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroExterior);
 						if (flag164)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
 						}
 						bool flag165 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroInterior);
 						if (flag165)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
 						}
 						bool flag166 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Colonia);
 						if (flag166)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Colonia.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Colonia.Trim(), h.a(1650513344)));
 						}
 						bool flag167 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Localidad);
 						if (flag167)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Localidad.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Localidad.Trim(), h.a(1650513344)));
 						}
 						bool flag168 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Referencia);
 						if (flag168)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Referencia.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Referencia.Trim(), h.a(1650513344)));
 						}
 						bool flag169 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Municipio);
 						if (flag169)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Municipio.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Municipio.Trim(), h.a(1650513344)));
 						}
 						bool flag170 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Estado);
 						if (flag170)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Estado.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Estado.Trim(), h.a(1650513344)));
 						}
 						bool flag171 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Pais);
 						if (flag171)
 						{
-							this.a(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Pais.Trim(), h.a(1650513344)));
+							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Pais.Trim(), h.a(1650513344)));
 						}
 						bool flag172 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.CodigoPostal);
 						if (flag172)
 						{
-							this.a(cls_ComercioExteriorEntity.Destinatario.Domicilio.CodigoPostal);
+							this.AgregaMensaje(cls_ComercioExteriorEntity.Destinatario.Domicilio.CodigoPostal);
 						}
 						foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_Mercancia cls_Mercancia in cls_ComercioExteriorEntity.Mercancias)
 						{
 							bool flag173 = !string.IsNullOrEmpty(cls_Mercancia.NoIdentificacion);
 							if (flag173)
 							{
-								this.a(cls_Mercancia.NoIdentificacion);
+								this.AgregaMensaje(cls_Mercancia.NoIdentificacion);
 							}
 							bool flag174 = !string.IsNullOrEmpty(cls_Mercancia.FraccionArancelaria);
 							if (flag174)
 							{
-								this.a(cls_Mercancia.FraccionArancelaria);
+								this.AgregaMensaje(cls_Mercancia.FraccionArancelaria);
 							}
 							// CantidadAduana and ValorUnitarioAduana are written with their own
 							// ToString and only when non-zero. ValorDolares is always written with
@@ -1208,42 +1208,42 @@ namespace CFDLib
 							if (flag175)
 							{
 								num = cls_Mercancia.CantidadAduana;
-								this.a(num.ToString().Replace(h.a(1650513307), string.Empty).Trim());
+								this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty).Trim());
 							}
 							bool flag176 = !string.IsNullOrEmpty(cls_Mercancia.UnidadAduana);
 							if (flag176)
 							{
-								this.a(cls_Mercancia.UnidadAduana);
+								this.AgregaMensaje(cls_Mercancia.UnidadAduana);
 							}
 							bool flag177 = cls_Mercancia.ValorUnitarioAduana != 0.0m;
 							if (flag177)
 							{
 								num = cls_Mercancia.ValorUnitarioAduana;
-								this.a(num.ToString());
+								this.AgregaMensaje(num.ToString());
 							}
 							num = cls_Mercancia.ValorDolares;
-							this.a(num.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
+							this.AgregaMensaje(num.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
 							foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_DescripcionEspecifica descripcionEspecifica in cls_Mercancia.DescripcionesEspecificas)
 							{
 								bool flag178 = !string.IsNullOrEmpty(descripcionEspecifica.Marca);
 								if (flag178)
 								{
-									this.a(descripcionEspecifica.Marca);
+									this.AgregaMensaje(descripcionEspecifica.Marca);
 								}
 								bool flag179 = !string.IsNullOrEmpty(descripcionEspecifica.Modelo);
 								if (flag179)
 								{
-									this.a(descripcionEspecifica.Modelo);
+									this.AgregaMensaje(descripcionEspecifica.Modelo);
 								}
 								bool flag180 = !string.IsNullOrEmpty(descripcionEspecifica.SubModelo);
 								if (flag180)
 								{
-									this.a(descripcionEspecifica.SubModelo);
+									this.AgregaMensaje(descripcionEspecifica.SubModelo);
 								}
 								bool flag181 = !string.IsNullOrEmpty(descripcionEspecifica.NumeroSerie);
 								if (flag181)
 								{
-									this.a(descripcionEspecifica.NumeroSerie);
+									this.AgregaMensaje(descripcionEspecifica.NumeroSerie);
 								}
 							}
 						}
@@ -1257,17 +1257,17 @@ namespace CFDLib
 						bool flag183 = !string.IsNullOrEmpty(cls_INEEntity.Version);
 						if (flag183)
 						{
-							this.a(cls_INEEntity.Version);
+							this.AgregaMensaje(cls_INEEntity.Version);
 						}
 						bool flag184 = !string.IsNullOrEmpty(cls_INEEntity.TipoProceso);
 						if (flag184)
 						{
-							this.a(cls_INEEntity.TipoProceso);
+							this.AgregaMensaje(cls_INEEntity.TipoProceso);
 						}
 						bool flag185 = !string.IsNullOrEmpty(cls_INEEntity.TipoComite);
 						if (flag185)
 						{
-							this.a(cls_INEEntity.TipoComite);
+							this.AgregaMensaje(cls_INEEntity.TipoComite);
 						}
 						// An IdContabilidad of zero counts as absent, both here and for each
 						// entity's accounting entries.
@@ -1275,7 +1275,7 @@ namespace CFDLib
 						if (flag186)
 						{
 							int idContabilidad = cls_INEEntity.IdContabilidad;
-							this.a(idContabilidad.ToString());
+							this.AgregaMensaje(idContabilidad.ToString());
 						}
 						// Entidad and each Contabilidad list must be non-null, because they are
 						// iterated without a check.
@@ -1284,12 +1284,12 @@ namespace CFDLib
 							bool flag187 = !string.IsNullOrEmpty(entidad.ClaveEntidad);
 							if (flag187)
 							{
-								this.a(entidad.ClaveEntidad);
+								this.AgregaMensaje(entidad.ClaveEntidad);
 							}
 							bool flag188 = !string.IsNullOrEmpty(entidad.Ambito);
 							if (flag188)
 							{
-								this.a(entidad.Ambito);
+								this.AgregaMensaje(entidad.Ambito);
 							}
 							foreach (CFDLib.Entities.INEConstruccion.CLS_Contabilidad contabilidad in entidad.Contabilidad)
 							{
@@ -1297,7 +1297,7 @@ namespace CFDLib
 								if (flag189)
 								{
 									int idContabilidad = contabilidad.IdContabilidad;
-									this.a(idContabilidad.ToString());
+									this.AgregaMensaje(idContabilidad.ToString());
 								}
 							}
 						}
@@ -1310,25 +1310,25 @@ namespace CFDLib
 					{
 						// Version, TipoNomina and the three dates are always written. The dates
 						// use h.a(1650513384), so an unset date still produces a field.
-						this.a(nominaEntity.Version);
-						this.a(nominaEntity.TipoNomina);
-						this.a(nominaEntity.FechaPago.ToString(h.a(1650513384)));
-						this.a(nominaEntity.FechaInicialPago.ToString(h.a(1650513384)));
-						this.a(nominaEntity.FechaFinalPago.ToString(h.a(1650513384)));
+						this.AgregaMensaje(nominaEntity.Version);
+						this.AgregaMensaje(nominaEntity.TipoNomina);
+						this.AgregaMensaje(nominaEntity.FechaPago.ToString(h.a(1650513384)));
+						this.AgregaMensaje(nominaEntity.FechaInicialPago.ToString(h.a(1650513384)));
+						this.AgregaMensaje(nominaEntity.FechaFinalPago.ToString(h.a(1650513384)));
 						num = nominaEntity.NumDiasPagados;
 						// Paid days use their own pattern h.a(1650513369), not the money format.
-						this.a(num.ToString(h.a(1650513369)).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(h.a(1650513369)).Replace(h.a(1650513307), string.Empty));
 						bool flag191 = nominaEntity.TotalPercepciones != 0.0m;
 						if (flag191)
 						{
 							num = nominaEntity.TotalPercepciones;
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 						bool flag192 = nominaEntity.TotalDeducciones != 0.0m;
 						if (flag192)
 						{
 							num = nominaEntity.TotalDeducciones;
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 						// When TotalOtrosPagos is non-zero it is written. When it is zero, it is
 						// written only if there is exactly one OtroPago and its TipoOtroPago
@@ -1342,7 +1342,7 @@ namespace CFDLib
 							if (flag194)
 							{
 								num = nominaEntity.TotalOtrosPagos;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							else
 							{
@@ -1350,7 +1350,7 @@ namespace CFDLib
 								if (flag195)
 								{
 									num = nominaEntity.TotalOtrosPagos;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1359,17 +1359,17 @@ namespace CFDLib
 						bool flag196 = !string.IsNullOrEmpty(nominaEntity.Emisor.Curp);
 						if (flag196)
 						{
-							this.a(nominaEntity.Emisor.Curp);
+							this.AgregaMensaje(nominaEntity.Emisor.Curp);
 						}
 						bool flag197 = !string.IsNullOrEmpty(nominaEntity.Emisor.RegistroPatronal);
 						if (flag197)
 						{
-							this.a(nominaEntity.Emisor.RegistroPatronal);
+							this.AgregaMensaje(nominaEntity.Emisor.RegistroPatronal);
 						}
 						bool flag198 = !string.IsNullOrEmpty(nominaEntity.Emisor.RfcPatronOrigen);
 						if (flag198)
 						{
-							this.a(nominaEntity.Emisor.RfcPatronOrigen);
+							this.AgregaMensaje(nominaEntity.Emisor.RfcPatronOrigen);
 						}
 						bool flag199 = nominaEntity.Emisor.EntidadSNCF != null;
 						if (flag199)
@@ -1377,12 +1377,12 @@ namespace CFDLib
 							bool flag200 = !string.IsNullOrEmpty(nominaEntity.Emisor.EntidadSNCF.OrigenRecurso);
 							if (flag200)
 							{
-								this.a(nominaEntity.Emisor.EntidadSNCF.OrigenRecurso);
+								this.AgregaMensaje(nominaEntity.Emisor.EntidadSNCF.OrigenRecurso);
 							}
 							// MontoRecursoPropio is always written once EntidadSNCF exists, even
 							// when zero.
 							num = nominaEntity.Emisor.EntidadSNCF.MontoRecursoPropio;
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 						bool flag201 = nominaEntity.Receptor != null;
 						if (flag201)
@@ -1390,97 +1390,97 @@ namespace CFDLib
 							bool flag202 = !string.IsNullOrEmpty(nominaEntity.Receptor.Curp);
 							if (flag202)
 							{
-								this.a(nominaEntity.Receptor.Curp);
+								this.AgregaMensaje(nominaEntity.Receptor.Curp);
 							}
 							bool flag203 = !string.IsNullOrEmpty(nominaEntity.Receptor.NumSeguridadSocial);
 							if (flag203)
 							{
-								this.a(nominaEntity.Receptor.NumSeguridadSocial);
+								this.AgregaMensaje(nominaEntity.Receptor.NumSeguridadSocial);
 							}
 							bool flag204 = nominaEntity.Receptor.FechaInicioRelLaboral != default(DateTime);
 							if (flag204)
 							{
-								this.a(nominaEntity.Receptor.FechaInicioRelLaboral.ToString(h.a(1650513384)));
+								this.AgregaMensaje(nominaEntity.Receptor.FechaInicioRelLaboral.ToString(h.a(1650513384)));
 							}
 							bool flag205 = !string.IsNullOrEmpty(nominaEntity.Receptor.Antigüedad);
 							if (flag205)
 							{
-								this.a(nominaEntity.Receptor.Antigüedad.ToString());
+								this.AgregaMensaje(nominaEntity.Receptor.Antigüedad.ToString());
 							}
 							bool flag206 = !string.IsNullOrEmpty(nominaEntity.Receptor.TipoContrato);
 							if (flag206)
 							{
-								this.a(nominaEntity.Receptor.TipoContrato);
+								this.AgregaMensaje(nominaEntity.Receptor.TipoContrato);
 							}
 							bool flag207 = !string.IsNullOrEmpty(nominaEntity.Receptor.Sindicalizado);
 							if (flag207)
 							{
-								this.a(nominaEntity.Receptor.Sindicalizado.ToString());
+								this.AgregaMensaje(nominaEntity.Receptor.Sindicalizado.ToString());
 							}
 							bool flag208 = !string.IsNullOrEmpty(nominaEntity.Receptor.TipoJornada);
 							if (flag208)
 							{
-								this.a(nominaEntity.Receptor.TipoJornada);
+								this.AgregaMensaje(nominaEntity.Receptor.TipoJornada);
 							}
 							// TipoRegimen and ClaveEntFed are written unconditionally, with no
 							// empty check.
-							this.a(nominaEntity.Receptor.TipoRegimen.ToString());
+							this.AgregaMensaje(nominaEntity.Receptor.TipoRegimen.ToString());
 							bool flag209 = !string.IsNullOrEmpty(nominaEntity.Receptor.NumEmpleado);
 							if (flag209)
 							{
-								this.a(nominaEntity.Receptor.NumEmpleado);
+								this.AgregaMensaje(nominaEntity.Receptor.NumEmpleado);
 							}
 							bool flag210 = !string.IsNullOrEmpty(nominaEntity.Receptor.Departamento);
 							if (flag210)
 							{
-								this.a(nominaEntity.Receptor.Departamento);
+								this.AgregaMensaje(nominaEntity.Receptor.Departamento);
 							}
 							bool flag211 = !string.IsNullOrEmpty(nominaEntity.Receptor.Puesto);
 							if (flag211)
 							{
-								this.a(nominaEntity.Receptor.Puesto);
+								this.AgregaMensaje(nominaEntity.Receptor.Puesto);
 							}
 							bool flag212 = !string.IsNullOrEmpty(nominaEntity.Receptor.RiesgoPuesto);
 							if (flag212)
 							{
-								this.a(nominaEntity.Receptor.RiesgoPuesto.ToString());
+								this.AgregaMensaje(nominaEntity.Receptor.RiesgoPuesto.ToString());
 							}
 							bool flag213 = !string.IsNullOrEmpty(nominaEntity.Receptor.PeriodicidadPago);
 							if (flag213)
 							{
-								this.a(nominaEntity.Receptor.PeriodicidadPago);
+								this.AgregaMensaje(nominaEntity.Receptor.PeriodicidadPago);
 							}
 							bool flag214 = !string.IsNullOrEmpty(nominaEntity.Receptor.Banco);
 							if (flag214)
 							{
-								this.a(nominaEntity.Receptor.Banco.ToString());
+								this.AgregaMensaje(nominaEntity.Receptor.Banco.ToString());
 							}
 							bool flag215 = !string.IsNullOrEmpty(nominaEntity.Receptor.CuentaBancaria);
 							if (flag215)
 							{
-								this.a(nominaEntity.Receptor.CuentaBancaria.ToString());
+								this.AgregaMensaje(nominaEntity.Receptor.CuentaBancaria.ToString());
 							}
 							bool flag216 = nominaEntity.Receptor.SalarioBaseCotApor != 0.0m;
 							if (flag216)
 							{
 								num = nominaEntity.Receptor.SalarioBaseCotApor;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag217 = nominaEntity.Receptor.SalarioDiarioIntegrado != 0.0m;
 							if (flag217)
 							{
 								num = nominaEntity.Receptor.SalarioDiarioIntegrado;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							this.a(nominaEntity.Receptor.ClaveEntFed.ToString());
+							this.AgregaMensaje(nominaEntity.Receptor.ClaveEntFed.ToString());
 							bool flag218 = nominaEntity.Receptor.SubContrataciones != null && nominaEntity.Receptor.SubContrataciones.Count > 0;
 							if (flag218)
 							{
 								foreach (CFDLib.Entities.Complementos.Nomina12.SubContratacionEntity subContratacionEntity in nominaEntity.Receptor.SubContrataciones)
 								{
-									this.a(subContratacionEntity.RfcLabora.ToString());
+									this.AgregaMensaje(subContratacionEntity.RfcLabora.ToString());
 									num = subContratacionEntity.PorcentajeTiempo;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1491,26 +1491,26 @@ namespace CFDLib
 							if (flag220)
 							{
 								num = nominaEntity.Percepciones.TotalSueldos;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag221 = nominaEntity.Percepciones.TotalSeparacionIndemnizacion != 0.0m;
 							if (flag221)
 							{
 								num = nominaEntity.Percepciones.TotalSeparacionIndemnizacion;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag222 = nominaEntity.Percepciones.TotalJubilacionPensionRetiro != 0.0m;
 							if (flag222)
 							{
 								num = nominaEntity.Percepciones.TotalJubilacionPensionRetiro;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							// TotalGravado and TotalExento are always written, while the three
 							// preceding totals need a non-zero value.
 							num = nominaEntity.Percepciones.TotalGravado;
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							num = nominaEntity.Percepciones.TotalExento;
-							this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							bool flag223 = nominaEntity.Percepciones.Percepciones != null && nominaEntity.Percepciones.Percepciones.Count > 0;
 							if (flag223)
 							{
@@ -1519,31 +1519,31 @@ namespace CFDLib
 									bool flag224 = !string.IsNullOrEmpty(percepcionEntity.TipoPercepcion);
 									if (flag224)
 									{
-										this.a(percepcionEntity.TipoPercepcion);
+										this.AgregaMensaje(percepcionEntity.TipoPercepcion);
 									}
 									bool flag225 = !string.IsNullOrEmpty(percepcionEntity.Clave);
 									if (flag225)
 									{
-										this.a(percepcionEntity.Clave);
+										this.AgregaMensaje(percepcionEntity.Clave);
 									}
 									bool flag226 = !string.IsNullOrEmpty(percepcionEntity.Concepto);
 									if (flag226)
 									{
-										this.a(percepcionEntity.Concepto);
+										this.AgregaMensaje(percepcionEntity.Concepto);
 									}
 									// Each perception always writes both ImporteGravado and
 									// ImporteExento, zero included.
 									num = percepcionEntity.ImporteGravado;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									num = percepcionEntity.ImporteExento;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									bool flag227 = percepcionEntity.AccionesOTitulos != null;
 									if (flag227)
 									{
 										num = percepcionEntity.AccionesOTitulos.ValorMercado;
-										this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 										num = percepcionEntity.AccionesOTitulos.PrecioAlOtorgarse;
-										this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 									bool flag228 = percepcionEntity.HorasExtra != null && percepcionEntity.HorasExtra.Count > 0;
 									if (flag228)
@@ -1552,11 +1552,11 @@ namespace CFDLib
 										{
 											// Days and hours use their plain ToString, with only
 											// the h.a(1650513307) text removed.
-											this.a(horasExtraEntity.Dias.ToString().Replace(h.a(1650513307), string.Empty));
-											this.a(horasExtraEntity.TipoHoras.ToString());
-											this.a(horasExtraEntity.HorasExtra.ToString().Replace(h.a(1650513307), string.Empty));
+											this.AgregaMensaje(horasExtraEntity.Dias.ToString().Replace(h.a(1650513307), string.Empty));
+											this.AgregaMensaje(horasExtraEntity.TipoHoras.ToString());
+											this.AgregaMensaje(horasExtraEntity.HorasExtra.ToString().Replace(h.a(1650513307), string.Empty));
 											num = horasExtraEntity.ImportePagado;
-											this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+											this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 										}
 									}
 								}
@@ -1565,28 +1565,28 @@ namespace CFDLib
 							if (flag229)
 							{
 								num = nominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								num = nominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								num = nominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								num = nominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								num = nominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag230 = nominaEntity.Percepciones.SeparacionIndemnizacion != null;
 							if (flag230)
 							{
 								num = nominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								this.a(nominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio.ToString().Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(nominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio.ToString().Replace(h.a(1650513307), string.Empty));
 								num = nominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								num = nominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								num = nominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 						bool flag231 = nominaEntity.Deducciones != null;
@@ -1596,13 +1596,13 @@ namespace CFDLib
 							if (flag232)
 							{
 								num = nominaEntity.Deducciones.TotalOtrasDeducciones;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag233 = nominaEntity.Deducciones.TotalImpuestosRetenidos != 0.0m;
 							if (flag233)
 							{
 								num = nominaEntity.Deducciones.TotalImpuestosRetenidos;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							bool flag234 = nominaEntity.Deducciones.Deducciones != null;
 							if (flag234)
@@ -1611,19 +1611,19 @@ namespace CFDLib
 								{
 									// TipoDeduccion and Importe are always written. Clave and
 									// Concepto are written only when non-empty.
-									this.a(deduccionEntity.TipoDeduccion.ToString());
+									this.AgregaMensaje(deduccionEntity.TipoDeduccion.ToString());
 									bool flag235 = !string.IsNullOrEmpty(deduccionEntity.Clave);
 									if (flag235)
 									{
-										this.a(deduccionEntity.Clave);
+										this.AgregaMensaje(deduccionEntity.Clave);
 									}
 									bool flag236 = !string.IsNullOrEmpty(deduccionEntity.Concepto);
 									if (flag236)
 									{
-										this.a(deduccionEntity.Concepto);
+										this.AgregaMensaje(deduccionEntity.Concepto);
 									}
 									num = deduccionEntity.Importe;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1634,28 +1634,28 @@ namespace CFDLib
 							{
 								// Each other-payment writes TipoOtroPago, Clave and Concepto
 								// unconditionally.
-								this.a(otroPagoEntity.TipoOtroPago);
-								this.a(otroPagoEntity.Clave);
-								this.a(otroPagoEntity.Concepto);
+								this.AgregaMensaje(otroPagoEntity.TipoOtroPago);
+								this.AgregaMensaje(otroPagoEntity.Clave);
+								this.AgregaMensaje(otroPagoEntity.Concepto);
 								num = otroPagoEntity.Importe;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								bool flag238 = otroPagoEntity.SubsidioAlEmpleo != null;
 								if (flag238)
 								{
 									num = otroPagoEntity.SubsidioAlEmpleo.SubsidioCausado;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 								bool flag239 = otroPagoEntity.CompensacionSaldosAFavor != null;
 								if (flag239)
 								{
 									num = otroPagoEntity.CompensacionSaldosAFavor.SaldoAFavor;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									// Año is written as a plain number through the decimal's
 									// ToString, not the money format.
 									num = otroPagoEntity.CompensacionSaldosAFavor.Año;
-									this.a(num.ToString().Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
 									num = otroPagoEntity.CompensacionSaldosAFavor.RemanenteSalFav;
-									this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1664,10 +1664,10 @@ namespace CFDLib
 						{
 							foreach (CFDLib.Entities.Complementos.Nomina12.IncapacidadEntity incapacidadEntity in nominaEntity.Incapacidades)
 							{
-								this.a(incapacidadEntity.DiasIncapacidad.ToString().Replace(h.a(1650513307), string.Empty));
-								this.a(incapacidadEntity.TipoIncapacidad.ToString());
+								this.AgregaMensaje(incapacidadEntity.DiasIncapacidad.ToString().Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(incapacidadEntity.TipoIncapacidad.ToString());
 								num = incapacidadEntity.ImporteMonetario;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
@@ -1679,7 +1679,7 @@ namespace CFDLib
 					bool flag242 = !string.IsNullOrEmpty(notariosPublicos.Version);
 					if (flag242)
 					{
-						this.a(notariosPublicos.Version);
+						this.AgregaMensaje(notariosPublicos.Version);
 					}
 					bool flag243 = notariosPublicos.DescInmuebles != null;
 					if (flag243)
@@ -1688,94 +1688,94 @@ namespace CFDLib
 						{
 							// Unlike the other supplements, the notary property fields are passed
 							// on without any null or empty check.
-							this.a(descInmueble.TipoInmueble);
-							this.a(descInmueble.Calle);
-							this.a(descInmueble.NoExterior);
-							this.a(descInmueble.NoInterior);
-							this.a(descInmueble.Colonia);
-							this.a(descInmueble.Localidad);
-							this.a(descInmueble.Referencia);
-							this.a(descInmueble.Municipio);
-							this.a(descInmueble.Estado);
-							this.a(descInmueble.Pais);
-							this.a(descInmueble.CodigoPostal);
+							this.AgregaMensaje(descInmueble.TipoInmueble);
+							this.AgregaMensaje(descInmueble.Calle);
+							this.AgregaMensaje(descInmueble.NoExterior);
+							this.AgregaMensaje(descInmueble.NoInterior);
+							this.AgregaMensaje(descInmueble.Colonia);
+							this.AgregaMensaje(descInmueble.Localidad);
+							this.AgregaMensaje(descInmueble.Referencia);
+							this.AgregaMensaje(descInmueble.Municipio);
+							this.AgregaMensaje(descInmueble.Estado);
+							this.AgregaMensaje(descInmueble.Pais);
+							this.AgregaMensaje(descInmueble.CodigoPostal);
 						}
 					}
 					bool flag244 = notariosPublicos.DatosOeracion != null;
 					if (flag244)
 					{
-						this.a(Convert.ToString(notariosPublicos.DatosOeracion.NumInstrumentoNotarial));
-						this.a(notariosPublicos.DatosOeracion.FechaInstNotarial.ToString(h.a(1650513384)));
+						this.AgregaMensaje(Convert.ToString(notariosPublicos.DatosOeracion.NumInstrumentoNotarial));
+						this.AgregaMensaje(notariosPublicos.DatosOeracion.FechaInstNotarial.ToString(h.a(1650513384)));
 						num = notariosPublicos.DatosOeracion.MontoOperacion;
-						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						num = notariosPublicos.DatosOeracion.Subtotal;
-						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						num = notariosPublicos.DatosOeracion.IVA;
-						this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					bool flag245 = notariosPublicos.DatosNotario != null;
 					if (flag245)
 					{
-						this.a(notariosPublicos.DatosNotario.CURP);
-						this.a(Convert.ToString(notariosPublicos.DatosNotario.NumNotaria));
-						this.a(notariosPublicos.DatosNotario.EntidadFederativa);
-						this.a(notariosPublicos.DatosNotario.Adscripcion);
+						this.AgregaMensaje(notariosPublicos.DatosNotario.CURP);
+						this.AgregaMensaje(Convert.ToString(notariosPublicos.DatosNotario.NumNotaria));
+						this.AgregaMensaje(notariosPublicos.DatosNotario.EntidadFederativa);
+						this.AgregaMensaje(notariosPublicos.DatosNotario.Adscripcion);
 					}
 					bool flag246 = notariosPublicos.DatosEnajenante != null;
 					if (flag246)
 					{
 						// Seller and buyer fields are passed through unchecked, like the property
 						// fields. Each Porcentaje uses the money format.
-						this.a(notariosPublicos.DatosEnajenante.CoproSocConyugalE);
+						this.AgregaMensaje(notariosPublicos.DatosEnajenante.CoproSocConyugalE);
 						bool flag247 = notariosPublicos.DatosEnajenante.DatosUnEnajenante != null;
 						if (flag247)
 						{
-							this.a(notariosPublicos.DatosEnajenante.DatosUnEnajenante.Nombre);
-							this.a(notariosPublicos.DatosEnajenante.DatosUnEnajenante.ApellidoPaterno);
-							this.a(notariosPublicos.DatosEnajenante.DatosUnEnajenante.ApellidoMaterno);
-							this.a(notariosPublicos.DatosEnajenante.DatosUnEnajenante.RFC);
-							this.a(notariosPublicos.DatosEnajenante.DatosUnEnajenante.CURP);
+							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.Nombre);
+							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.ApellidoPaterno);
+							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.ApellidoMaterno);
+							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.RFC);
+							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.CURP);
 						}
 						bool flag248 = notariosPublicos.DatosEnajenante.DatosEnajenanteCopSC != null;
 						if (flag248)
 						{
 							foreach (CFDLib.Entities.NotariosPublicosEntity.DatosEnajenanteCopSC datosEnajenanteCopSC in notariosPublicos.DatosEnajenante.DatosEnajenanteCopSC)
 							{
-								this.a(datosEnajenanteCopSC.Nombre);
-								this.a(datosEnajenanteCopSC.ApellidoPaterno);
-								this.a(datosEnajenanteCopSC.ApellidoMaterno);
-								this.a(datosEnajenanteCopSC.RFC);
-								this.a(datosEnajenanteCopSC.CURP);
+								this.AgregaMensaje(datosEnajenanteCopSC.Nombre);
+								this.AgregaMensaje(datosEnajenanteCopSC.ApellidoPaterno);
+								this.AgregaMensaje(datosEnajenanteCopSC.ApellidoMaterno);
+								this.AgregaMensaje(datosEnajenanteCopSC.RFC);
+								this.AgregaMensaje(datosEnajenanteCopSC.CURP);
 								num = datosEnajenanteCopSC.Porcentaje;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
 					bool flag249 = notariosPublicos.DatosAdquiriente != null;
 					if (flag249)
 					{
-						this.a(notariosPublicos.DatosAdquiriente.CoproSocConyugalE);
+						this.AgregaMensaje(notariosPublicos.DatosAdquiriente.CoproSocConyugalE);
 						bool flag250 = notariosPublicos.DatosAdquiriente.DatosUnAdquiriente != null;
 						if (flag250)
 						{
-							this.a(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.Nombre);
-							this.a(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.ApellidoPaterno);
-							this.a(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.ApellidoMaterno);
-							this.a(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.RFC);
-							this.a(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.CURP);
+							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.Nombre);
+							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.ApellidoPaterno);
+							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.ApellidoMaterno);
+							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.RFC);
+							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.CURP);
 						}
 						bool flag251 = notariosPublicos.DatosAdquiriente.DatosAdquirientesCopSC != null;
 						if (flag251)
 						{
 							foreach (CFDLib.Entities.NotariosPublicosEntity.DatosAdquirientesCopSC datosAdquirientesCopSC in notariosPublicos.DatosAdquiriente.DatosAdquirientesCopSC)
 							{
-								this.a(datosAdquirientesCopSC.Nombre);
-								this.a(datosAdquirientesCopSC.ApellidoPaterno);
-								this.a(datosAdquirientesCopSC.ApellidoMaterno);
-								this.a(datosAdquirientesCopSC.RFC);
-								this.a(datosAdquirientesCopSC.CURP);
+								this.AgregaMensaje(datosAdquirientesCopSC.Nombre);
+								this.AgregaMensaje(datosAdquirientesCopSC.ApellidoPaterno);
+								this.AgregaMensaje(datosAdquirientesCopSC.ApellidoMaterno);
+								this.AgregaMensaje(datosAdquirientesCopSC.RFC);
+								this.AgregaMensaje(datosAdquirientesCopSC.CURP);
 								num = datosAdquirientesCopSC.Porcentaje;
-								this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
@@ -1788,59 +1788,59 @@ namespace CFDLib
 						bool flag253 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Version);
 						if (flag253)
 						{
-							this.a(cls_ServiciosParcialesEntity.Version);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Version);
 						}
 						bool flag254 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.NumPerLicoAut);
 						if (flag254)
 						{
-							this.a(cls_ServiciosParcialesEntity.NumPerLicoAut);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.NumPerLicoAut);
 						}
 						// Inmueble is dereferenced without a null check, so it must be set
 						// whenever a partial-services entry exists.
 						bool flag255 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Calle);
 						if (flag255)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.Calle);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Calle);
 						}
 						bool flag256 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.NoExterior);
 						if (flag256)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.NoExterior);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.NoExterior);
 						}
 						bool flag257 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.NoInterior);
 						if (flag257)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.NoInterior);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.NoInterior);
 						}
 						bool flag258 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Colonia);
 						if (flag258)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.Colonia);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Colonia);
 						}
 						bool flag259 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Localidad);
 						if (flag259)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.Localidad);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Localidad);
 						}
 						bool flag260 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Referencia);
 						if (flag260)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.Referencia);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Referencia);
 						}
 						bool flag261 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Municipio);
 						if (flag261)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.Municipio);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Municipio);
 						}
 						bool flag262 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Estado);
 						if (flag262)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.Estado);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Estado);
 						}
 						bool flag263 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.CodigoPostal);
 						if (flag263)
 						{
-							this.a(cls_ServiciosParcialesEntity.Inmueble.CodigoPostal);
+							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.CodigoPostal);
 						}
 					}
 				}
@@ -1851,51 +1851,51 @@ namespace CFDLib
 					bool flag265 = !string.IsNullOrEmpty(vehiculoUsado.Version);
 					if (flag265)
 					{
-						this.a(vehiculoUsado.Version);
+						this.AgregaMensaje(vehiculoUsado.Version);
 					}
 					// Both acquisition and sale amounts, and later Valor, are always written, zero
 					// included.
 					num = vehiculoUsado.MontoAdquisicion;
-					this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					num = vehiculoUsado.MontoEnajenacion;
-					this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					bool flag266 = !string.IsNullOrEmpty(vehiculoUsado.ClaveVehicular);
 					if (flag266)
 					{
-						this.a(vehiculoUsado.ClaveVehicular);
+						this.AgregaMensaje(vehiculoUsado.ClaveVehicular);
 					}
 					bool flag267 = !string.IsNullOrEmpty(vehiculoUsado.Marca);
 					if (flag267)
 					{
-						this.a(vehiculoUsado.Marca);
+						this.AgregaMensaje(vehiculoUsado.Marca);
 					}
 					bool flag268 = !string.IsNullOrEmpty(vehiculoUsado.Tipo);
 					if (flag268)
 					{
-						this.a(vehiculoUsado.Tipo);
+						this.AgregaMensaje(vehiculoUsado.Tipo);
 					}
 					bool flag269 = !string.IsNullOrEmpty(vehiculoUsado.Modelo);
 					if (flag269)
 					{
-						this.a(vehiculoUsado.Modelo);
+						this.AgregaMensaje(vehiculoUsado.Modelo);
 					}
 					bool flag270 = !string.IsNullOrEmpty(vehiculoUsado.NumeroMotor);
 					if (flag270)
 					{
-						this.a(vehiculoUsado.NumeroMotor);
+						this.AgregaMensaje(vehiculoUsado.NumeroMotor);
 					}
 					bool flag271 = !string.IsNullOrEmpty(vehiculoUsado.NumeroSerie);
 					if (flag271)
 					{
-						this.a(vehiculoUsado.NumeroSerie);
+						this.AgregaMensaje(vehiculoUsado.NumeroSerie);
 					}
 					bool flag272 = !string.IsNullOrEmpty(vehiculoUsado.NIV);
 					if (flag272)
 					{
-						this.a(vehiculoUsado.NIV);
+						this.AgregaMensaje(vehiculoUsado.NIV);
 					}
 					num = vehiculoUsado.Valor;
-					this.a(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					bool flag273 = !string.IsNullOrEmpty(vehiculoUsado.AduanaNumero);
 					// AduanaFecha is written only inside this block, so the customs date appears
 					// only when AduanaNumero is non-empty. It is always written there, even if
@@ -1905,13 +1905,13 @@ namespace CFDLib
 						bool flag274 = !string.IsNullOrEmpty(vehiculoUsado.AduanaNumero);
 						if (flag274)
 						{
-							this.a(vehiculoUsado.AduanaNumero);
+							this.AgregaMensaje(vehiculoUsado.AduanaNumero);
 						}
-						this.a(vehiculoUsado.AduanaFecha.ToString(h.a(1650513384)));
+						this.AgregaMensaje(vehiculoUsado.AduanaFecha.ToString(h.a(1650513384)));
 						bool flag275 = !string.IsNullOrEmpty(vehiculoUsado.Aduana);
 						if (flag275)
 						{
-							this.a(vehiculoUsado.Aduana);
+							this.AgregaMensaje(vehiculoUsado.Aduana);
 						}
 					}
 				}
@@ -1923,7 +1923,7 @@ namespace CFDLib
 					bool flag277 = !string.IsNullOrEmpty(comprobante.Complemento.LeyendasFiscales.Version.Trim());
 					if (flag277)
 					{
-						this.a(comprobante.Complemento.LeyendasFiscales.Version.Trim());
+						this.AgregaMensaje(comprobante.Complemento.LeyendasFiscales.Version.Trim());
 					}
 					foreach (CFDLib.Entities.Complementos.CLS_Leyenda cls_Leyenda in comprobante.Complemento.LeyendasFiscales.Leyendas)
 					{
@@ -1932,24 +1932,24 @@ namespace CFDLib
 						bool flag278 = cls_Leyenda.disposicionFiscal != null && !string.IsNullOrEmpty(cls_Leyenda.disposicionFiscal.Trim());
 						if (flag278)
 						{
-							this.a(cls_Leyenda.disposicionFiscal.Trim());
+							this.AgregaMensaje(cls_Leyenda.disposicionFiscal.Trim());
 						}
 						bool flag279 = cls_Leyenda.norma != null && !string.IsNullOrEmpty(cls_Leyenda.norma.Trim());
 						if (flag279)
 						{
-							this.a(cls_Leyenda.norma.Trim());
+							this.AgregaMensaje(cls_Leyenda.norma.Trim());
 						}
 						bool flag280 = cls_Leyenda.textoLeyenda != null && !string.IsNullOrEmpty(cls_Leyenda.textoLeyenda.Trim());
 						if (flag280)
 						{
-							this.a(cls_Leyenda.textoLeyenda.Trim());
+							this.AgregaMensaje(cls_Leyenda.textoLeyenda.Trim());
 						}
 					}
 				}
 				// Fields are joined with h.a(1650513201) and wrapped on both sides with
 				// h.a(1650513208). With no fields at all the result is just the two wrappers
 				// around an empty join.
-				result = h.a(1650513208) + string.Join(h.a(1650513201), this.b.ToArray()) + h.a(1650513208);
+				result = h.a(1650513208) + string.Join(h.a(1650513201), this.lista.ToArray()) + h.a(1650513208);
 			}
 			catch (Exception ex)
 			{
