@@ -1,7 +1,7 @@
 namespace SATProcessCore.SATProcessWS {
     using System.Runtime.Serialization;
 
-    // Data contracts of the SATProcess service that the operations in Reference.2.cs exchange;
+    // Data contracts of the SATProcess service that the operations in Reference.ServiceContract.cs exchange;
     // only the members that this library reads or sets.
 
     [DataContract(Name="CLS_SolicitudUsuario_Info", Namespace="http://schemas.datacontract.org/2004/07/SATProcessWSCore.EntityObjects")]
