@@ -70,8 +70,8 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
                     this.CargarProyecto(this.projectId);
                     // The download starts at once without a form, after the project settings are
                     // loaded.
-                    LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process.CLS_DownloadBL cLS_DownloadBL = new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process.CLS_DownloadBL(string.Empty);
-                    cLS_DownloadBL.Start();
+                    LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process.CLS_DownloadBL downloadBL = new LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Process.CLS_DownloadBL(string.Empty);
+                    downloadBL.Start();
                     break;
                 }
             case "Menu\\BlackListsNET\\Verification":
@@ -254,7 +254,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
         originType = OriginType.All;
         SaveInvoiceTotals saveInvoiceTotals = SaveInvoiceTotals.dsSaveInvoices;
         invoicesModule = InvoicesModule.Payroll;
-        bool flag = false;
+        bool autoSend = false;
         if (oParameter != null)
         {
             text = string.Empty;
@@ -306,7 +306,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             if (oParameter.Count > 3)
             {
                 // Auto send is on only when index 3 is exactly "Pagos".
-                flag = oParameter[3].ToString() == "Pagos";
+                autoSend = oParameter[3].ToString() == "Pagos";
             }
             if (oParameter.Count > 5)
             {
@@ -351,7 +351,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             lItem.SetVerificationType(verificationType);
             lItem.SetArticleType(articleType);
             lItem.SetOriginType(originType);
-            lItem.SetAutoSend(flag);
+            lItem.SetAutoSend(autoSend);
             lItem.SetSaveInvoiceTotals(saveInvoiceTotals);
             lItem.SetInvoicesModule(invoicesModule);
             this.ExecuteForm(lItem);
@@ -362,19 +362,19 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
 
     private void CFDVent()
     {
-        int num = default(int);
+        int integradorId = default(int);
         xEBC860010 lItem = default(xEBC860010);
-        CLS_IntegradorConfigBAL cLS_IntegradorConfigBAL = new CLS_IntegradorConfigBAL();
+        CLS_IntegradorConfigBAL integradorConfigBAL = new CLS_IntegradorConfigBAL();
         try
         {
             // GetId must return a positive id for a configured integrator. Zero or less ends in
             // the exception below.
-            num = cLS_IntegradorConfigBAL.GetId("LORVAVEX.MINETRA.Connector.eSat.15714.CFD");
-            if (num > 0)
+            integradorId = integradorConfigBAL.GetId("LORVAVEX.MINETRA.Connector.eSat.15714.CFD");
+            if (integradorId > 0)
             {
                 using (lItem = new xEBC860010())
                 {
-                    lItem.CtrL_SeguimientoEmpresas1.idConfigIntegrador = num;
+                    lItem.CtrL_SeguimientoEmpresas1.idConfigIntegrador = integradorId;
                     lItem.ShowDialog();
                 }
                 return;
@@ -392,18 +392,18 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
 
     private void ReciboVent()
     {
-        int num = default(int);
+        int integradorId = default(int);
         xEBC860010 lItem = default(xEBC860010);
-        CLS_IntegradorConfigBAL cLS_IntegradorConfigBAL = new CLS_IntegradorConfigBAL();
+        CLS_IntegradorConfigBAL integradorConfigBAL = new CLS_IntegradorConfigBAL();
         try
         {
             // Same flow as CFDVent, but it looks up the receipt integrator instead.
-            num = cLS_IntegradorConfigBAL.GetId("LORVAVEX.MINETRA.Connector.eSat.15714.Recibo");
-            if (num > 0)
+            integradorId = integradorConfigBAL.GetId("LORVAVEX.MINETRA.Connector.eSat.15714.Recibo");
+            if (integradorId > 0)
             {
                 using (lItem = new xEBC860010())
                 {
-                    lItem.CtrL_SeguimientoEmpresas1.idConfigIntegrador = num;
+                    lItem.CtrL_SeguimientoEmpresas1.idConfigIntegrador = integradorId;
                     lItem.ShowDialog();
                 }
                 return;
@@ -418,17 +418,17 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
 
     private void TaxPayerReport()
     {
-        CLS_BookInfo cLS_BookInfo = new CLS_BookInfo();
+        CLS_BookInfo bookInfo = new CLS_BookInfo();
         xEBC110014 lItem = default(xEBC110014);
-        cLS_BookInfo = new CLS_Book().GetBook("TaxPayerReportDB");
+        bookInfo = new CLS_Book().GetBook("TaxPayerReportDB");
         using (lItem = new xEBC110014())
         {
             // Restricts the viewer to the single document set below.
             lItem.OnlyOneDocument = true;
-            lItem.BookId = cLS_BookInfo.Id;
+            lItem.BookId = bookInfo.Id;
             // Opens the document one below ActualFolio. For example, ActualFolio 15 opens document
             // 14.
-            lItem.DocumentNumber = cLS_BookInfo.ActualFolio - 1;
+            lItem.DocumentNumber = bookInfo.ActualFolio - 1;
             lItem.ShowDialog();
         }
     }
@@ -440,11 +440,11 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
         if (!lTI.Contains(","))
         {
             XmlPreviewForm lItem = new XmlPreviewForm();
-            ComprobantesBAL cOMPROBANTESBAL = new ComprobantesBAL();
+            ComprobantesBAL comprobantesBAL = new ComprobantesBAL();
             CLS_ResultInfo item = new CLS_ResultInfo();
             // The id must be numeric, or Convert.ToInt32 throws.
-            CLS_ResultInfo cLS_ResultInfo2 = cOMPROBANTESBAL.GetResult(Convert.ToInt32(lTI), oInvoicesModule);
-            lItem.SetResultInfo(cLS_ResultInfo2);
+            CLS_ResultInfo resultInfo = comprobantesBAL.GetResult(Convert.ToInt32(lTI), oInvoicesModule);
+            lItem.SetResultInfo(resultInfo);
             this.ExecuteForm(lItem);
             return;
         }
@@ -455,8 +455,8 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
     {
         if (MessageBox.Show("Los archivos XML que se descargarán son los mismos que tí ó la persona responsable ha\r\ngenerado. ¿En verdad deseas descargar los archivos?", string.Empty, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
         {
-            string text = string.Empty;
-            ComprobantesBAL cOMPROBANTESBAL = new ComprobantesBAL();
+            string folder = string.Empty;
+            ComprobantesBAL comprobantesBAL = new ComprobantesBAL();
             if (lTI.Split(new char[] { ',' }).Length == 0)
             {
                 System.Windows.Forms.MessageBox.Show("Es necesario seleccionar uno ó más registro.", string.Empty, MessageBoxButtons.OK);
@@ -469,13 +469,13 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             saveFileDialog.FileName = "Archivos_CFDI";
             if (saveFileDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
             {
-                text = Path.GetDirectoryName(saveFileDialog.FileName);
+                folder = Path.GetDirectoryName(saveFileDialog.FileName);
             }
             // Cancelling the dialog leaves the folder empty and returns without downloading or
             // showing a message.
-            if (!string.IsNullOrEmpty(text))
+            if (!string.IsNullOrEmpty(folder))
             {
-                cOMPROBANTESBAL.DownloadXMLSubSet(lTI, oInvoicesModule, text);
+                comprobantesBAL.DownloadXMLSubSet(lTI, oInvoicesModule, folder);
                 return;
             }
             return;
@@ -487,31 +487,31 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
     private void VisualizarComprobante(string lTI, CLS_Enums_Info.InvoicesModule oInvoicesModule, string extraParam)
     {
         char[] separator = new char[] { ',' };
-        string[] array = lTI.Split(separator);
-        string[] array2 = extraParam.Split(separator);
-        if (array.Length == 0)
+        string[] ids = lTI.Split(separator);
+        string[] extraParams = extraParam.Split(separator);
+        if (ids.Length == 0)
         {
             System.Windows.Forms.MessageBox.Show("Es necesario seleccionar uno ó más registro.", string.Empty, MessageBoxButtons.OK);
             return;
         }
-        ComprobantesBAL cOMPROBANTESBAL = new ComprobantesBAL();
+        ComprobantesBAL comprobantesBAL = new ComprobantesBAL();
         // Only the first comma-separated value of extraParam counts. "Receiver" selects received
         // documents and anything else selects issued, e.g. "Receiver,Issued" gives received.
-        CLS_Enums_Info.eCFDDirection direction = (array2[0] == "Receiver") ? CLS_Enums_Info.eCFDDirection.kDirectionReceived : CLS_Enums_Info.eCFDDirection.kDirectionIssued;
+        CLS_Enums_Info.eCFDDirection direction = (extraParams[0] == "Receiver") ? CLS_Enums_Info.eCFDDirection.kDirectionReceived : CLS_Enums_Info.eCFDDirection.kDirectionIssued;
         // The original comma-separated id list is passed on as a single string.
-        cOMPROBANTESBAL.VisualizarPDFSubSet(lTI, oInvoicesModule, direction);
+        comprobantesBAL.VisualizarPDFSubSet(lTI, oInvoicesModule, direction);
     }
 
     private void DownloadPDFInvoice(string lTI, CLS_Enums_Info.InvoicesModule oInvoicesModule, string extraParam)
     {
         if (MessageBox.Show("Los archivos PDF que se descargarán son los mismos que tí(ó la persona responsable) ha\r\ngenerado. ¿En verdad deseas descargar los archivos?", string.Empty, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
         {
-            string text = string.Empty;
-            ComprobantesBAL cOMPROBANTESBAL = new ComprobantesBAL();
-            char[] array = new char[] { ',' };
-            string[] array2 = lTI.Split(array);
-            string[] array3 = extraParam.Split(array);
-            if (array2.Length == 0)
+            string folder = string.Empty;
+            ComprobantesBAL comprobantesBAL = new ComprobantesBAL();
+            char[] separator = new char[] { ',' };
+            string[] ids = lTI.Split(separator);
+            string[] extraParams = extraParam.Split(separator);
+            if (ids.Length == 0)
             {
                 System.Windows.Forms.MessageBox.Show("Es necesario seleccionar uno ó más registro.", string.Empty, MessageBoxButtons.OK);
                 return;
@@ -520,14 +520,14 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
             saveFileDialog.FileName = "Archivos_CFDI";
             if (saveFileDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
             {
-                text = Path.GetDirectoryName(saveFileDialog.FileName);
+                folder = Path.GetDirectoryName(saveFileDialog.FileName);
             }
-            if (!string.IsNullOrEmpty(text))
+            if (!string.IsNullOrEmpty(folder))
             {
                 // The direction is worked out only after a folder has been chosen. The rule is the
                 // same as in the PDF preview.
-                CLS_Enums_Info.eCFDDirection direction = (array3[0] == "Receiver") ? CLS_Enums_Info.eCFDDirection.kDirectionReceived : CLS_Enums_Info.eCFDDirection.kDirectionIssued;
-                cOMPROBANTESBAL.DownloadPDFSubSet(lTI, oInvoicesModule, text, direction);
+                CLS_Enums_Info.eCFDDirection direction = (extraParams[0] == "Receiver") ? CLS_Enums_Info.eCFDDirection.kDirectionReceived : CLS_Enums_Info.eCFDDirection.kDirectionIssued;
+                comprobantesBAL.DownloadPDFSubSet(lTI, oInvoicesModule, folder, direction);
                 return;
             }
             return;
@@ -540,7 +540,7 @@ public sealed partial class MenuOptionRunner : BaseMenuOptions
         if (oParameter != null)
         {
             ReportsForm reportsForm = new ReportsForm();
-            CLS_VerificationLNBL cLS_VerificationLNBL = new CLS_VerificationLNBL(string.Empty);
+            CLS_VerificationLNBL verificationBL = new CLS_VerificationLNBL(string.Empty);
             CLS_Enums_Info.ArticleType type = CLS_Enums_Info.ArticleType.SAT69;
             CLS_Enums_Info.ConcentratedReport unitData = CLS_Enums_Info.ConcentratedReport.bNoGroup;
             CLS_Enums_Info.InvoicesModule module = InvoicesModule.Invoices;
