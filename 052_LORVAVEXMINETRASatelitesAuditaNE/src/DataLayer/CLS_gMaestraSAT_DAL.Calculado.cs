@@ -56,32 +56,32 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 CLS_MAESTRA Objct = new CLS_MAESTRA();
                 Objct.ConnectionString = base.ConnectionString;
                 this.HeaderTableName = Objct.GetHeaderTableName(this.BookName);
-                string Book = Objct.GetHeaderTableName("gComprobanteSATENC");
-                string j = Objct.GetHeaderTableName("eFactCancelacion");
+                string comprobanteTable = Objct.GetHeaderTableName("gComprobanteSATENC");
+                string cancelacionesTable = Objct.GetHeaderTableName("eFactCancelacion");
                 if (!string.IsNullOrEmpty(this.HeaderTableName))
                 {
-                    string str5 = Properties.Resources.scr_ComprobantesAuditaNet_Cancelaciones.ToString();
-                    str5 = str5.Replace("<GMAESTRA>", this.HeaderTableName);
-                    str5 = str5.Replace("<CANCELACIONES>", j);
-                    str5 = str5.Replace("<GCOMPROBANTE>", Book);
+                    string script = Properties.Resources.scr_ComprobantesAuditaNet_Cancelaciones;
+                    script = script.Replace("<GMAESTRA>", this.HeaderTableName);
+                    script = script.Replace("<CANCELACIONES>", cancelacionesTable);
+                    script = script.Replace("<GCOMPROBANTE>", comprobanteTable);
 
                     if (!IncludeCancelled)
                     {
                         // The filter is appended after the whole script, so the script has to end
                         // in a WHERE clause this AND can extend.
-                        str5 = str5 + $" AND (ISNULL(Maestra.{this.FieldName.Cancelado},0)=0) ;";
+                        script = script + $" AND (ISNULL(Maestra.{this.FieldName.Cancelado},0)=0) ;";
                     }
                     // @MES is given its own quotes, while @ORIGEN is inserted bare, so the script
                     // must already wrap @ORIGEN in quotes. Single quotes in both values are
                     // doubled.
-                    string Query = str5.Replace("@ANIO", Anio.ToString()).Replace("@MES", "'" + (Mes ?? string.Empty).Replace("'", "''") + "'").Replace("@ORIGEN", (Origen ?? string.Empty).Replace("'", "''"));
+                    string Query = script.Replace("@ANIO", Anio.ToString()).Replace("@MES", "'" + (Mes ?? string.Empty).Replace("'", "''") + "'").Replace("@ORIGEN", (Origen ?? string.Empty).Replace("'", "''"));
                     DataTable dt = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Query, Connection, 1800);
                     return true;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                throw new Exception(exception1.Message);
+                throw new Exception(exception.Message);
             }
             return false;
         }
@@ -96,27 +96,27 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             {
                 CLS_MAESTRA Objct = new CLS_MAESTRA();
                 Objct.ConnectionString = base.ConnectionString;
-                string str = Objct.GetHeaderTableName("gMaestra");
-                string Book = Objct.GetHeaderTableName("gComprobanteEnc");
-                string j = Objct.GetHeaderTableName("eFactCancelacion");
-                if (!string.IsNullOrEmpty(str))
+                string maestraTable = Objct.GetHeaderTableName("gMaestra");
+                string comprobanteTable = Objct.GetHeaderTableName("gComprobanteEnc");
+                string cancelacionesTable = Objct.GetHeaderTableName("eFactCancelacion");
+                if (!string.IsNullOrEmpty(maestraTable))
                 {
-                    string str5 = Properties.Resources.scr_ComprobantesGuardata_Cancelaciones.ToString();
-                    str5 = str5.Replace("<GMAESTRA>", str);
-                    str5 = str5.Replace("<CANCELACIONES>", j);
-                    str5 = str5.Replace("<GCOMPROBANTE>", Book);
+                    string script = Properties.Resources.scr_ComprobantesGuardata_Cancelaciones;
+                    script = script.Replace("<GMAESTRA>", maestraTable);
+                    script = script.Replace("<CANCELACIONES>", cancelacionesTable);
+                    script = script.Replace("<GCOMPROBANTE>", comprobanteTable);
                     if (!IncludeCancelled)
                     {
-                        str5 = str5 + $" AND (ISNULL(Maestra.{"Cancelado"},0)=0) ;";
+                        script = script + $" AND (ISNULL(Maestra.{"Cancelado"},0)=0) ;";
                     }
-                    string Query = str5.Replace("@ANIO", Anio.ToString()).Replace("@MES", "'" + (Mes ?? string.Empty).Replace("'", "''") + "'").Replace("@ORIGEN", (Origen ?? string.Empty).Replace("'", "''"));
+                    string Query = script.Replace("@ANIO", Anio.ToString()).Replace("@MES", "'" + (Mes ?? string.Empty).Replace("'", "''") + "'").Replace("@ORIGEN", (Origen ?? string.Empty).Replace("'", "''"));
                     DataTable dt = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(Query, Connection, 1800);
                     return true;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception exception)
             {
-                throw new Exception(exception1.Message);
+                throw new Exception(exception.Message);
             }
             return false;
         }
@@ -190,18 +190,18 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             try
             {
                 CLS_MAESTRA cls_MAESTRA = new CLS_MAESTRA();
-                string book = cls_MAESTRA.GetHeaderTableName("gMaestra");
-                string book2 = cls_MAESTRA.GetHeaderTableName("gComprobanteENC");
-                string text = (Properties.Resources.scr_NotasCreditoGuardata_Cancelaciones).Replace("<GMAESTRA>", book).Replace("<GCOMPROBANTE>", book2);
-                string text2 = "@DATEINITIAL";
-                string str = "'";
+                string maestraTable = cls_MAESTRA.GetHeaderTableName("gMaestra");
+                string comprobanteTable = cls_MAESTRA.GetHeaderTableName("gComprobanteENC");
+                string script = (Properties.Resources.scr_NotasCreditoGuardata_Cancelaciones).Replace("<GMAESTRA>", maestraTable).Replace("<GCOMPROBANTE>", comprobanteTable);
+                string dateParameter = "@DATEINITIAL";
+                string quote = "'";
                 // The DateTime constructor throws for a month outside 1 to 12 or an invalid year.
                 // The exception is rethrown with its message only.
                 DateTime dateTime = new DateTime(Anio, Mes, 1);
 
                 // The first day of the month is passed as a quoted yyyy-MM-dd literal, which does
                 // not depend on the culture.
-                string Query = text.Replace(text2, str + dateTime.ToString("yyyy-MM-dd") + "'");
+                string Query = script.Replace(dateParameter, quote + dateTime.ToString("yyyy-MM-dd") + "'");
                 return SqlHelper.ExecuteDatatable(Query, Connection, 900);
             }
             catch (Exception ex)
