@@ -146,16 +146,16 @@ namespace SATProcessWinForm.Forms.Asistente
                 }
                 else
                 {
-                    string str1 = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, SATProcessCore.Properties.Resources.ConfigMonitorSatFileName);
-                    string str2 = Path.Combine(ConfigurationInfo.InstallationPath, SATProcessCore.Properties.Resources.ConfigMonitorSatFileName);
-                    string str3 = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Permisos.cfg");
-                    string str4 = Path.Combine(ConfigurationInfo.InstallationPath, "Permisos.cfg");
+                    string sourceMonitorConfig = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, SATProcessCore.Properties.Resources.ConfigMonitorSatFileName);
+                    string targetMonitorConfig = Path.Combine(ConfigurationInfo.InstallationPath, SATProcessCore.Properties.Resources.ConfigMonitorSatFileName);
+                    string sourcePermissions = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Permisos.cfg");
+                    string targetPermissions = Path.Combine(ConfigurationInfo.InstallationPath, "Permisos.cfg");
                     if (Result)
                     {
-                        if (!str1.ToUpper().Equals(str2.ToUpper()))
-                            File.Copy(str1, str2, true);
-                        if (!str3.ToUpper().Equals(str4.ToUpper()))
-                            File.Copy(str3, str4, true);
+                        if (!sourceMonitorConfig.ToUpper().Equals(targetMonitorConfig.ToUpper()))
+                            File.Copy(sourceMonitorConfig, targetMonitorConfig, true);
+                        if (!sourcePermissions.ToUpper().Equals(targetPermissions.ToUpper()))
+                            File.Copy(sourcePermissions, targetPermissions, true);
 
                         DownloadDefaultCatalogs();
 

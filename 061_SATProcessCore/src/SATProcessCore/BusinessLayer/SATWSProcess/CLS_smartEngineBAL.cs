@@ -2105,14 +2105,14 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
             if (!NetworkInterface.GetIsNetworkAvailable()) return false;
             var url = @"https://connectivity-check.example/service.svc";
             var counter = 0;
-            var flag = false;
-            while (counter <= 2 && !flag)
+            var connected = false;
+            while (counter <= 2 && !connected)
             {
                 WebResponse resp = null;
                 try
                 {
                     resp = WebRequest.Create(new Uri(url)).GetResponse();
-                    flag = resp != null;
+                    connected = resp != null;
                 }
                 catch (Exception e)
                 {
@@ -2125,7 +2125,7 @@ namespace SATProcessCore.BusinessLayer.SATWSProcess
                     resp?.Close();
                 }
             }
-            return flag;
+            return connected;
         }
 
         /// <summary>
