@@ -567,8 +567,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         {
             try
             {
-                CLS_FixesBAL cLS_FixesBAL = new CLS_FixesBAL();
-                return cLS_FixesBAL.CreateSQLFunctionStringSplit();
+                CLS_FixesBAL fixesBAL = new CLS_FixesBAL();
+                return fixesBAL.CreateSQLFunctionStringSplit();
             }
             catch (Exception ex)
             {
@@ -580,8 +580,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         {
             try
             {
-                CLS_FixesBAL cLS_FixesBAL = new CLS_FixesBAL();
-                return cLS_FixesBAL.CreateSQLFunctionEOMonth();
+                CLS_FixesBAL fixesBAL = new CLS_FixesBAL();
+                return fixesBAL.CreateSQLFunctionEOMonth();
             }
             catch (Exception ex)
             {
@@ -593,8 +593,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         {
             try
             {
-                CLS_FixesBAL cLS_FixesBAL = new CLS_FixesBAL();
-                return cLS_FixesBAL.CreateSQLFunctionDateFromParts();
+                CLS_FixesBAL fixesBAL = new CLS_FixesBAL();
+                return fixesBAL.CreateSQLFunctionDateFromParts();
             }
             catch (Exception ex)
             {
@@ -606,8 +606,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         {
             try
             {
-                CLS_FixesBAL cLS_FixesBAL = new CLS_FixesBAL();
-                return cLS_FixesBAL.CreateSQLFunctionLimitPrecision();
+                CLS_FixesBAL fixesBAL = new CLS_FixesBAL();
+                return fixesBAL.CreateSQLFunctionLimitPrecision();
             }
             catch (Exception ex)
             {
@@ -619,8 +619,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
         {
             try
             {
-                CLS_FixesBAL cLS_FixesBAL = new CLS_FixesBAL();
-                return cLS_FixesBAL.CreateSQLFunctionRoundSAT();
+                CLS_FixesBAL fixesBAL = new CLS_FixesBAL();
+                return fixesBAL.CreateSQLFunctionRoundSAT();
             }
             catch (Exception ex)
             {

@@ -607,7 +607,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
 
                     this.callback.FireEvent(new CLS_BackgroundResponseInfo() { StepCustom = "PROCESO", MssgDet = "VisualizarPDF_4_LN", MssgGral = "VisualizarPDF_1_LN" });
 
-                    CLS_QRCodeBAL cLS_QRCodeBAL = new CLS_QRCodeBAL();
+                    CLS_QRCodeBAL qrCodeBAL = new CLS_QRCodeBAL();
                     CLS_ResultInfo _comprobante = new CLS_ResultInfo();
                     foreach (string _qrId in txt.Split('|'))
                     {
@@ -617,7 +617,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
 
                         if (_comprobante != null)
                         {
-                            cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                            qrCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
                         }
                     }
 
@@ -682,7 +682,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                         }
 
                         CLS_ResultInfo _comprobante = new CLS_ResultInfo();
-                        CLS_QRCodeBAL cLS_QRCodeBAL = new CLS_QRCodeBAL();
+                        CLS_QRCodeBAL qrCodeBAL = new CLS_QRCodeBAL();
 
                         _comprobante = this.GetResult(_id, Module);
                         if (_comprobante == null)
@@ -692,7 +692,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                         }
                         string SelloSAT = this.GetSelloSAT(_id, Module);
 
-                        cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                        qrCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
 
                         string nameFile = string.Format("{0}_{1}.pdf", _comprobante.RFC, _comprobante.UUID);
                         string PDF_SavePath = Path.Combine(savePath, nameFile);
@@ -708,7 +708,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                             _cryRptDoc.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, PDF_SavePath);
                         }
 
-                        cLS_QRCodeBAL.DeleteQRCode(99, _id);
+                        qrCodeBAL.DeleteQRCode(99, _id);
                         page++;
                     }
 
@@ -1063,7 +1063,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
 
                 parameterArrayList.Add(txt);
 
-                CLS_QRCodeBAL cLS_QRCodeBAL = new CLS_QRCodeBAL();
+                CLS_QRCodeBAL qrCodeBAL = new CLS_QRCodeBAL();
                 CLS_ResultInfo _comprobante = new CLS_ResultInfo();
                 foreach (string _qrId in Ids)
                 {
@@ -1073,7 +1073,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
 
                     if (_comprobante != null)
                     {
-                        cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                        qrCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
                     }
                 }
                 CLS_Report report = new CLS_Report();
@@ -1085,7 +1085,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                 {
                     foreach (string _qrId in Ids)
                     {
-                        cLS_QRCodeBAL.DeleteQRCode(99, Convert.ToInt32(_qrId));
+                        qrCodeBAL.DeleteQRCode(99, Convert.ToInt32(_qrId));
                     }
                 }
             }
@@ -1156,14 +1156,14 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                     }
 
                     CLS_ResultInfo _comprobante = new CLS_ResultInfo();
-                    CLS_QRCodeBAL cLS_QRCodeBAL = new CLS_QRCodeBAL();
+                    CLS_QRCodeBAL qrCodeBAL = new CLS_QRCodeBAL();
 
                     _comprobante = this.GetResult(_id, Module);
                     string SelloSAT = this.GetSelloSAT(_id, Module);
 
                     if (_comprobante != null)
                     {
-                        cLS_QRCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
+                        qrCodeBAL.BuildAndInsertQRCode(99, _comprobante.Id, _comprobante.Total, _comprobante.TipoDeCambio, _comprobante.VersionCFDI, SelloSAT, _comprobante.RFCEmisor, _comprobante.RFCReceptor, _comprobante.UUID, 2, Direction);
                     }
 
                     string nameFile = string.Format("{0}_{1}.pdf", _comprobante.RFC, _comprobante.UUID);
@@ -1184,7 +1184,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Comprobant
                         cryRptDoc.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, PDF_SavePath);
                     }
 
-                    cLS_QRCodeBAL.DeleteQRCode(99, _id);
+                    qrCodeBAL.DeleteQRCode(99, _id);
                 }
 
                 if (SplashScreenManager.Default.IsSplashFormVisible)

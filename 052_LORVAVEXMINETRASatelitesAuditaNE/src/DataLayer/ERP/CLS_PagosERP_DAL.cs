@@ -1127,11 +1127,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 int index = 0;
                 int numBaja = 0;
                 int omitidos = 0;
-                CLS_gMaestraSAT_DAL cLS_GMaestraSAT = new CLS_gMaestraSAT_DAL();
-                IdPagosERP = cLS_GMaestraSAT.GetFolioOnly(BookName);
+                CLS_gMaestraSAT_DAL gMaestraSATDAL = new CLS_gMaestraSAT_DAL();
+                IdPagosERP = gMaestraSATDAL.GetFolioOnly(BookName);
 
-                CLS_gMaestraSAT_BAL cLS_GMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
-                DataTable dtPagos = cLS_GMaestraSAT_BAL.GetTableSchema(BookName, "1"); //Obtiene el schema de la tabla
+                CLS_gMaestraSAT_BAL gMaestraSATBAL = new CLS_gMaestraSAT_BAL();
+                DataTable dtPagos = gMaestraSATBAL.GetTableSchema(BookName, "1"); //Obtiene el schema de la tabla
                 int contador = 0;
                 int limitador = 1000;
                 foreach (DataRow Row in TablaTemporal.Rows)
@@ -1159,8 +1159,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     if (contador == limitador || TablaTemporal.Rows.Count == index + 1)
                     {
                         IdPagosERP = contador;
-                        cLS_GMaestraSAT.GetFolio(BookName, IdPagosERP);//Asigna el incremental para no bloquear el num_doc
-                        IdPagosERP = cLS_GMaestraSAT.GetFolioOnly(BookName);
+                        gMaestraSATDAL.GetFolio(BookName, IdPagosERP);//Asigna el incremental para no bloquear el num_doc
+                        IdPagosERP = gMaestraSATDAL.GetFolioOnly(BookName);
                         InsertBulk(dtPagos);
                         dtPagos.Clear();
                         contador = 0;
@@ -1188,11 +1188,11 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                 int index = 0;
                 int numBaja = 0;
                 int omitidos = 0;
-                CLS_gMaestraSAT_DAL cLS_GMaestraSAT = new CLS_gMaestraSAT_DAL();
-                IdPagosERP = cLS_GMaestraSAT.GetFolioOnly(BookName);
+                CLS_gMaestraSAT_DAL gMaestraSATDAL = new CLS_gMaestraSAT_DAL();
+                IdPagosERP = gMaestraSATDAL.GetFolioOnly(BookName);
 
-                CLS_gMaestraSAT_BAL cLS_GMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
-                DataTable dtPagos = cLS_GMaestraSAT_BAL.GetTableSchema(BookName, "1"); //Obtiene el schema de la tabla
+                CLS_gMaestraSAT_BAL gMaestraSATBAL = new CLS_gMaestraSAT_BAL();
+                DataTable dtPagos = gMaestraSATBAL.GetTableSchema(BookName, "1"); //Obtiene el schema de la tabla
                 int contador = 0;
                 int limitador = 1000;
                 foreach (DataRow Row in TablaTemporal.Rows)
@@ -1220,8 +1220,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.ERP
                     if (contador == limitador || TablaTemporal.Rows.Count == index + 1)
                     {
                         IdPagosERP = contador;
-                        cLS_GMaestraSAT.GetFolio(BookName, IdPagosERP);//Asigna el incremental para no bloquear el num_doc
-                        IdPagosERP = cLS_GMaestraSAT.GetFolioOnly(BookName);
+                        gMaestraSATDAL.GetFolio(BookName, IdPagosERP);//Asigna el incremental para no bloquear el num_doc
+                        IdPagosERP = gMaestraSATDAL.GetFolioOnly(BookName);
                         InsertBulk(dtPagos);
                         dtPagos.Clear();
                         contador = 0;

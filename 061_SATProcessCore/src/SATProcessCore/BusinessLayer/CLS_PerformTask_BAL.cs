@@ -496,8 +496,8 @@ namespace SATProcessCore.BusinessLayer
                                 cuadresDiariosBAL.ImportarCuadresDiariosMetadatosVsCFDIs(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
 
                                 //ejecutar cuadre de periodos faltantes en el mes pasado
-                                CLS_CFDIsFaltantesBAL cFDIsFaltantesBAL = new CLS_CFDIsFaltantesBAL(ebookConnectionString);
-                                cFDIsFaltantesBAL.ImportarCFDIsFaltantes(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
+                                CLS_CFDIsFaltantesBAL cfdisFaltantesBAL = new CLS_CFDIsFaltantesBAL(ebookConnectionString);
+                                cfdisFaltantesBAL.ImportarCFDIsFaltantes(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
                             }
                             catch
                             {
@@ -510,7 +510,7 @@ namespace SATProcessCore.BusinessLayer
                         else
                         {
                             CLS_CuadresDiariosBAL cuadresDiariosBAL = new CLS_CuadresDiariosBAL(ebookConnectionString);
-                            CLS_CFDIsFaltantesBAL cFDIsFaltantesBAL = new CLS_CFDIsFaltantesBAL(ebookConnectionString);
+                            CLS_CFDIsFaltantesBAL cfdisFaltantesBAL = new CLS_CFDIsFaltantesBAL(ebookConnectionString);
 
                             DateTime fechaInicial = new DateTime(fecha.Year, fecha.Month, 1, 0, 0, 0);
                             // Worked example: on 10 Mar the range is 1 Mar 00:00:00 to 9 Mar
@@ -519,7 +519,7 @@ namespace SATProcessCore.BusinessLayer
 
                             string msgCuadresDiariosMVSCFDIs = cuadresDiariosBAL.ImportarCuadresDiariosMetadatosVsCFDIs(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
 
-                            var msgCFDIsFaltantes = cFDIsFaltantesBAL.ImportarCFDIsFaltantes(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
+                            var msgCFDIsFaltantes = cfdisFaltantesBAL.ImportarCFDIsFaltantes(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
 
                             // The two imports report problems as returned text, not by throwing. A
                             // detail counts as successful only when both messages are blank.
@@ -657,7 +657,7 @@ namespace SATProcessCore.BusinessLayer
                         var webScraping = new CLS_PhpWebScraping_BAL(project.Id, ebookConnectionString, "");
 
                         var cuadresDiariosBAL = new CLS_CuadresDiariosBAL(ebookConnectionString);
-                        var cFDIsFaltantesBAL = new CLS_CFDIsFaltantesBAL(ebookConnectionString);
+                        var cfdisFaltantesBAL = new CLS_CFDIsFaltantesBAL(ebookConnectionString);
 
                         DateTime startDate = new DateTime(now1.Year, now1.Month, 1, 0, 0, 0);
                         // Same window as the daily squaring: from the first of the month up to one
@@ -695,7 +695,7 @@ namespace SATProcessCore.BusinessLayer
                                     // One whole day: for example 5 Mar 00:00:00 to 5 Mar 23:59:59.
                                     DateTime fechaFinal = fechaInicial.AddDays(1).AddSeconds(-1);
 
-                                    var invoices = cFDIsFaltantesBAL.GetMissingUUIDs(fechaInicial, fechaFinal);
+                                    var invoices = cfdisFaltantesBAL.GetMissingUUIDs(fechaInicial, fechaFinal);
 
                                     // A day with no missing UUIDs is skipped. That also guarantees
                                     // the stock check below is never made on an empty list.
@@ -805,7 +805,7 @@ namespace SATProcessCore.BusinessLayer
                                             var msgCuadresDiariosMVSCFDIs = cuadresDiariosBAL.ImportarCuadresDiariosMetadatosVsCFDIs(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
 
                                             //actualizar los faltantes
-                                            var msgCFDIsFaltantes = cFDIsFaltantesBAL.ImportarCFDIsFaltantes(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
+                                            var msgCFDIsFaltantes = cfdisFaltantesBAL.ImportarCFDIsFaltantes(fechaInicial, fechaFinal, rfc, ebookConnectionString, project.Id);
 
                                             if (!string.IsNullOrWhiteSpace(msgCuadresDiariosMVSCFDIs) || !string.IsNullOrWhiteSpace(msgCFDIsFaltantes))
                                             {
@@ -938,9 +938,9 @@ namespace SATProcessCore.BusinessLayer
 
                     BitacoraHeader.Detalles = new List<CLS_Bitacora_Info>();
 
-                    CLS_AutomaticDownloadParams_BAL bALAutomaticDownloadParams_BAL = new CLS_AutomaticDownloadParams_BAL(new CLS_AutomaticDownloadParams_DAL());
+                    CLS_AutomaticDownloadParams_BAL automaticDownloadParamsBAL = new CLS_AutomaticDownloadParams_BAL(new CLS_AutomaticDownloadParams_DAL());
 
-                    bALAutomaticDownloadParams_BAL.downloadAndUpdateParametersByWS();
+                    automaticDownloadParamsBAL.downloadAndUpdateParametersByWS();
 
                     CLS_Bitacora_Info BitacoraDetail = new CLS_Bitacora_Info
                     {

@@ -165,16 +165,16 @@ namespace SATProcessCore.DataLayer.Historics
 
                 foreach (DataRow row in InfoDT.Rows)
                 {
-                    CLS_AnalysisDetail_Info cLS_AnalysisDetail_Info = GetEntityObjectHeader(row);
-                    if (cLS_AnalysisDetail_Info != null)
+                    CLS_AnalysisDetail_Info analysisDetail = GetEntityObjectHeader(row);
+                    if (analysisDetail != null)
                     {
                         // The DBNull guard keeps TotalIncidents at its default if the count column
                         // ever comes back null.
                         if (row["TotalIncidents"] != DBNull.Value)
                         {
-                            cLS_AnalysisDetail_Info.TotalIncidents = Convert.ToInt32(row["TotalIncidents"]);
+                            analysisDetail.TotalIncidents = Convert.ToInt32(row["TotalIncidents"]);
                         }
-                        List.Add(cLS_AnalysisDetail_Info);
+                        List.Add(analysisDetail);
                     }
                 }
 
