@@ -526,8 +526,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     new CLS_FieldValues("FechaListaSAT", nRow["FechaListaSAT"].ToString(), ModEnums.FieldType.Date),
                     new CLS_FieldValues("FechaActualizacionLista", nRow["FechaActualizacionLista"].ToString(), ModEnums.FieldType.Date),
                     new CLS_FieldValues("FechaValidacionRFC", nRow["FechaValidacionRFC"].ToString(), ModEnums.FieldType.Date),
-                    new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), ModEnums.FieldType.Text),
-                    new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), ModEnums.FieldType.Text)
+                    new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString(), ModEnums.FieldType.Text),
+                    new CLS_FieldValues("Origen", nRow["Origen"].ToString(), ModEnums.FieldType.Text)
                     };
 
                     CLS_MAESTRA maestra = new CLS_MAESTRA() { ConnectionString = ConnectionString }; //5.1.0.11
@@ -625,8 +625,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                         new CLS_FieldValues("FechaListaSAT", nRow["FechaListaSAT"].ToString(), ModEnums.FieldType.Date),
                         new CLS_FieldValues("FechaActualizacionLista", nRow["FechaActualizacionLista"].ToString(), ModEnums.FieldType.Date),
                         new CLS_FieldValues("FechaValidacionRFC", nRow["FechaValidacionRFC"].ToString(), ModEnums.FieldType.Date),
-                        new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), ModEnums.FieldType.Text),
-                        new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), ModEnums.FieldType.Text)
+                        new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString(), ModEnums.FieldType.Text),
+                        new CLS_FieldValues("Origen", nRow["Origen"].ToString(), ModEnums.FieldType.Text)
 
                     };
 

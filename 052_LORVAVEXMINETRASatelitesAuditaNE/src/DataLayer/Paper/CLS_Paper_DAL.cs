@@ -491,9 +491,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     fieldValList.Add(new CLS_FieldValues("VendorRFC", nRow["VendorRFC"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiDocumentType", nRow["CfdiDocumentType"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiUUID", nRow["CfdiUUID"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiMontoTotal", nRow["CfdiMontoTotal"].ToString().ToString(), ModEnums.FieldType.DOUBLE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiMontoTotal", nRow["CfdiMontoTotal"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiMoneda", nRow["CfdiMoneda"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiTipodecambio", nRow["CfdiTipodecambio"].ToString().ToString(), ModEnums.FieldType.DOUBLE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiTipodecambio", nRow["CfdiTipodecambio"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("fdiTaxCode", nRow["fdiTaxCode"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiPaymentTerms", nRow["CfdiPaymentTerms"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiNumRegistroSAP", nRow["CfdiNumRegistroSAP"].ToString(), ModEnums.FieldType.STRING));
@@ -617,9 +617,9 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Paper
                     fieldValList.Add(new CLS_FieldValues("VendorRFC", nRow["VendorRFC"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiDocumentType", nRow["CfdiDocumentType"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiUUID", nRow["CfdiUUID"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiMontoTotal", nRow["CfdiMontoTotal"].ToString().ToString(), ModEnums.FieldType.DOUBLE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiMontoTotal", nRow["CfdiMontoTotal"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiMoneda", nRow["CfdiMoneda"].ToString(), ModEnums.FieldType.STRING));
-                    fieldValList.Add(new CLS_FieldValues("CfdiTipodecambio", nRow["CfdiTipodecambio"].ToString().ToString(), ModEnums.FieldType.DOUBLE));
+                    fieldValList.Add(new CLS_FieldValues("CfdiTipodecambio", nRow["CfdiTipodecambio"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("fdiTaxCode", nRow["fdiTaxCode"].ToString(), ModEnums.FieldType.DOUBLE));
                     fieldValList.Add(new CLS_FieldValues("CfdiPaymentTerms", nRow["CfdiPaymentTerms"].ToString(), ModEnums.FieldType.STRING));
                     fieldValList.Add(new CLS_FieldValues("CfdiNumRegistroSAP", nRow["CfdiNumRegistroSAP"].ToString(), ModEnums.FieldType.STRING));
