@@ -379,8 +379,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 // The template is stamped with the public TemplateVersion constant.
                 _Template.Version = TemplateVersion;
 
-                CoreFoundation.eBook.BusinessLayer.CLS_BookStructure _BookStructure = new CoreFoundation.eBook.BusinessLayer.CLS_BookStructure(_AssemblyName, _Book, BookDescription, _Template);
-                return _BookStructure;
+                return new CoreFoundation.eBook.BusinessLayer.CLS_BookStructure(_AssemblyName, _Book, BookDescription, _Template);
             }
             catch (Exception _er)
             {

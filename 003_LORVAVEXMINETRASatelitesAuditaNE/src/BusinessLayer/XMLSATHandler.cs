@@ -159,8 +159,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
                 exMssg = string.Format("XMLSATHandler.ParallelDownload: {0}", ex.Message);
                 throw new Exception(exMssg);
             }
-            bool result = true;
-            return result;
+            return true;
         }
 
         public static string getCookie(string url)

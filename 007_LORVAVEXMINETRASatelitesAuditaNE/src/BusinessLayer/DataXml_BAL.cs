@@ -543,8 +543,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             int pos3 = val.IndexOf("\"");
             // Taking the substring from the original xml is fine because ToUpper keeps the same
             // positions as the text being indexed.
-            string res = xml.Substring(pos + pos2, pos3);
-            return res;
+            return xml.Substring(pos + pos2, pos3);
         }
 
         private void ClearData(DataTable dt)

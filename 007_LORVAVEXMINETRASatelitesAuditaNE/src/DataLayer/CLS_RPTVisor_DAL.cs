@@ -1284,9 +1284,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 // invoice date and 1 for stamping date.
                 ht.Add("@TIPOFECHA", Convert.ToInt32(TipoFecha));
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1310,9 +1308,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHAINI", FHAINI);
                 ht.Add("@FHAFIN", FHAFIN);
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1336,9 +1332,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHAINI", FHAINI);
                 ht.Add("@FHAFIN", FHAFIN);
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1364,9 +1358,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHAFIN", FHAFIN);
                 ht.Add("@TIPOFECHA", Convert.ToInt32(TipoFecha));
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1390,9 +1382,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHAINI", FHAINI);
                 ht.Add("@FHAFIN", FHAFIN);
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1416,9 +1406,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHAINI", FHAINI);
                 ht.Add("@FHAFIN", FHAFIN);
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1444,9 +1432,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHAFIN", FHAFIN);
                 ht.Add("@TIPOFECHA", Convert.ToInt32(TipoFecha));
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1472,9 +1458,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHA_INIT", FHAINI);
                 ht.Add("@FHA_END", FHAFIN);
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1507,9 +1491,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 // The module is passed as the enum's integer value.
                 ht.Add("@MODULO", Convert.ToInt32(Modulo));
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1602,9 +1584,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHA_END", FHAFIN);
                 ht.Add("@MODULO", Convert.ToInt32(Modulo));
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {
@@ -1792,9 +1772,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                 ht.Add("@FHA_END", FHAFIN);
                 ht.Add("@MODULO", Convert.ToInt32(Modulo));
 
-                DataTable result = SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
-
-                return result;
+                return SqlHelper.GetTableFromStoredProcedure(Procedure, ht, this.ConnectionString, 999);
             }
             catch (Exception ex)
             {

@@ -724,9 +724,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // hyphens. Days with no invoices produce no row.
                 string localquery = $"select Convert(date,FechaFacturacionSAT) as Fecha, count(num_doc) as cantidad from gMaestrasat where NUM_DOC>0 and (Convert(date,FechaFacturacionSAT)) >= '{FechaInicial.ToString("yyyy-MM-dd")}' and (Convert(date,FechaFacturacionSAT)) <'{FechaFinal.AddDays(1).ToString("yyyy-MM-dd")}' and LEN(UUIDSAT) = 36 AND ltrim(rtrim(RFCEmisorSAT)) = ltrim(rtrim('{EscapeSql(CompanyRFC)}')) group by (Convert(date,FechaFacturacionSAT)) order by fecha";
 
-                DataTable resultTable = SqlHelper.ExecuteDatatable(localquery, Connection);
-
-                return resultTable;
+                return SqlHelper.ExecuteDatatable(localquery, Connection);
             }
             catch (Exception ex)
             {
@@ -750,9 +748,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                 // on each side before comparing.
                 string localquery = $"select Convert(date,FechaFacturacionSAT) as Fecha, count(num_doc) as cantidad from gMaestrasat where NUM_DOC>0 and (Convert(date,FechaFacturacionSAT)) >= '{FechaInicial.ToString("yyyy-MM-dd")}' and (Convert(date,FechaFacturacionSAT)) <'{FechaFinal.AddDays(1).ToString("yyyy-MM-dd")}' and LEN(UUIDSAT) = 36 AND ltrim(rtrim(RFCReceptorSAT)) = ltrim(rtrim('{EscapeSql(CompanyRFC.Trim())}')) AND ltrim(rtrim(RFCEmisorSAT)) <> ltrim(rtrim('{EscapeSql(CompanyRFC.Trim())}')) group by (Convert(date,FechaFacturacionSAT)) order by fecha";
 
-                DataTable resultTable = SqlHelper.ExecuteDatatable(localquery, Connection);
-
-                return resultTable;
+                return SqlHelper.ExecuteDatatable(localquery, Connection);
             }
             catch (Exception ex)
             {

@@ -89,8 +89,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     lstCampos.Add(new CLS_FieldValues("Padre", SolicitudInfo.Padre.ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto));
                     // Returns the new document number that the book assigns; that number is what
                     // the other methods use as NUM_DOC.
-                    int _num_doc = Functions.InsertinBook(BookName, lstCampos, null, ConnectionString);
-                    return _num_doc;
+                    return Functions.InsertinBook(BookName, lstCampos, null, ConnectionString);
                 }
                 else
                     throw new Exception("No se recibio parametro para agregar.");
@@ -134,8 +133,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     lstCampos.Add(new CLS_FieldValues("Padre", SolicitudInfo.Padre, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto));
                     // Overwrites all listed fields of the row whose NUM_DOC equals
                     // SolicitudInfo.Id.
-                    int _num_doc = Functions.UpdateinBook(BookName, lstCampos, null, SolicitudInfo.Id, ConnectionString);
-                    return _num_doc;
+                    return Functions.UpdateinBook(BookName, lstCampos, null, SolicitudInfo.Id, ConnectionString);
                 }
                 else
                     throw new Exception("No se recibio parametro para actualizar.");

@@ -1819,8 +1819,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Articulo69
             Template.Description = BookName;
             Template.Version = TemplateVersion;
             Template.Fields = GetFieldCollectionStructure();
-            CLS_BookStructure eBookStructure = new CLS_BookStructure(AssemblyName, Book, BookDescription, Template);
-            return eBookStructure;
+            return new CLS_BookStructure(AssemblyName, Book, BookDescription, Template);
         }
 
         public string GetBodyArticulo69()

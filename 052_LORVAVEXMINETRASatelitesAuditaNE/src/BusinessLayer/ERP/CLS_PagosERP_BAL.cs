@@ -84,8 +84,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ERP
                 Template.Fields = GetTemplateFields();
 
                 //Structure del libro
-                var resp = new CLS_BookStructure(AssemblyName, Book, "Book", Template);
-                return resp;
+                return new CLS_BookStructure(AssemblyName, Book, "Book", Template);
             }
             catch (Exception ex)
             {

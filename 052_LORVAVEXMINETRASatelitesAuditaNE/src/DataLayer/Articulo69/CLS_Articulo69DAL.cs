@@ -472,15 +472,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     fieldTable.Add(new CLS_FieldValues("RazonSocial", nRow["RazonSocial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("IsArticulo69", ((Convert.ToBoolean(nRow["IsArticulo69"])) ? 1 : 0).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean));
                     fieldTable.Add(new CLS_FieldValues("Tipo", nRow["Tipo"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("FechaInicial", nRow["FechaInicial"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("FechaPublicacion", nRow["FechaPublicacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("FechaListaSAT", nRow["FechaListaSAT"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("FechaActualizacionLista", nRow["FechaActualizacionLista"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("FechaValidacionRFC", nRow["FechaValidacionRFC"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("FechaInicial", nRow["FechaInicial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
+                    fieldTable.Add(new CLS_FieldValues("FechaPublicacion", nRow["FechaPublicacion"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
+                    fieldTable.Add(new CLS_FieldValues("FechaListaSAT", nRow["FechaListaSAT"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
+                    fieldTable.Add(new CLS_FieldValues("FechaActualizacionLista", nRow["FechaActualizacionLista"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
+                    fieldTable.Add(new CLS_FieldValues("FechaValidacionRFC", nRow["FechaValidacionRFC"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
+                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
 
                     CLS_MAESTRA mtoArticulo69 = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = mtoArticulo69.GetHeaderTableName(BookName);
@@ -548,15 +548,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
                     fieldTable.Add(new CLS_FieldValues("RazonSocial", nRow["RazonSocial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
                     fieldTable.Add(new CLS_FieldValues("IsArticulo69", ((Convert.ToBoolean(nRow["IsArticulo69"])) ? 1 : 0).ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean));
                     fieldTable.Add(new CLS_FieldValues("Tipo", nRow["Tipo"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
-                    fieldTable.Add(new CLS_FieldValues("FechaInicial", nRow["FechaInicial"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("FechaPublicacion", nRow["FechaPublicacion"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
+                    fieldTable.Add(new CLS_FieldValues("EstatusInvestigacion", nRow["EstatusInvestigacion"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Message", nRow["Message"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Persona", nRow["Persona"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("FechaInicial", nRow["FechaInicial"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
+                    fieldTable.Add(new CLS_FieldValues("FechaPublicacion", nRow["FechaPublicacion"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaListaSAT", nRow["FechaListaSAT"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaActualizacionLista", nRow["FechaActualizacionLista"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
                     fieldTable.Add(new CLS_FieldValues("FechaValidacionRFC", nRow["FechaValidacionRFC"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Date));
-                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString().ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
+                    fieldTable.Add(new CLS_FieldValues("Origen", nRow["Origen"].ToString(), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING));
 
                     CLS_MAESTRA mtoArticulo69 = new CLS_MAESTRA { ConnectionString = ConnectionString };
                     HeaderTableName = mtoArticulo69.GetHeaderTableName(BookName);
@@ -2414,8 +2414,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Articulo69
             {
                 // The merge script must return a result set whose first row has an ErrMessage
                 // column.
-                string strMsg = SqlHelper.ExecuteDatatable(Resources.UpdateOrInsertLN.ToString(), ConnectionString).Rows[0]["ErrMessage"].ToString();
-                return strMsg;
+                return SqlHelper.ExecuteDatatable(Resources.UpdateOrInsertLN.ToString(), ConnectionString).Rows[0]["ErrMessage"].ToString();
             }
             catch (Exception ex) { throw new Exception("InsertOrUpdateLN: " + ex.Message); }
         }

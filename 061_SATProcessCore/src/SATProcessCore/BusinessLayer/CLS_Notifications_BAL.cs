@@ -977,8 +977,7 @@ namespace SATProcessCore.BusinessLayer
                 var HTMLTags = htmlDocument.DocumentNode.SelectNodes("//*[text()[contains(., '[TABLEDETAILS]')]]");
                 if (HTMLTags != null && HTMLTags.Count > 0)
                 {
-                    var tableTags = HTMLTags.First();
-                    return tableTags;
+                    return HTMLTags.First();
                 }
 
                 return null;

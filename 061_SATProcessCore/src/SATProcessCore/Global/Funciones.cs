@@ -346,8 +346,7 @@ namespace SATProcessCore.Global
         {
             // Returns the Spanish month name in lower case, for example "marzo" for month 3.
             DateTimeFormatInfo formatInfo = new CultureInfo("es-MX", false).DateTimeFormat;
-            string monthName = formatInfo.GetMonthName(fechaEmision.Month);
-            return monthName;
+            return formatInfo.GetMonthName(fechaEmision.Month);
         }
 
         /// <summary>
@@ -384,8 +383,7 @@ namespace SATProcessCore.Global
             TimeZoneInfo infoZona;
             try { infoZona = TimeZoneInfo.FindSystemTimeZoneById("Central Standard Time (Mexico)"); }
             catch (TimeZoneNotFoundException) { infoZona = TimeZoneInfo.FindSystemTimeZoneById("America/Mexico_City"); }
-            DateTime zonaHoraria = TimeZoneInfo.ConvertTime(DateTime.Now.ToUniversalTime(), TimeZoneInfo.Utc, infoZona);
-            return zonaHoraria;
+            return TimeZoneInfo.ConvertTime(DateTime.Now.ToUniversalTime(), TimeZoneInfo.Utc, infoZona);
         }
         #endregion
 

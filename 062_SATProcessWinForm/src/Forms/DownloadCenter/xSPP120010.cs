@@ -1705,8 +1705,7 @@ namespace SATProcessWinForm.Forms.DownloadCenter
             SelectedDaysOfMonth.RemoveAll(x => x == 0);
             // Days come back in ascending order no matter the order the user clicked them, so the
             // text in the edit and the saved array are always sorted.
-            int[] ToReturn = SelectedDaysOfMonth.OrderBy(x => x).ToArray();
-            return ToReturn;
+            return SelectedDaysOfMonth.OrderBy(x => x).ToArray();
         } // end GetSelectDaysOfMonth
 
         /// <summary>

@@ -729,8 +729,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.Complementos.Pagos
                     , "MesSAT", GetMonth(Month)
                     , "OrigenSAT", (Origin ?? string.Empty).Replace("'", "''")
                     ));
-                DataTable result0 = SqlHelper.ExecuteDatatable(sqlQuery.ToString(), this.ConnectionString, 999);
-                return result0;
+                return SqlHelper.ExecuteDatatable(sqlQuery.ToString(), this.ConnectionString, 999);
             }
             catch (Exception ex)
             {

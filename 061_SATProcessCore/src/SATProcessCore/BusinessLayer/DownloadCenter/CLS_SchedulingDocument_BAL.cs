@@ -230,8 +230,7 @@ namespace SATProcessCore.BusinessLayer.DownloadCenter
                     Fields = GetTemplateFieldCollection(),
                     Version = TemplateVersion
                 };
-                CLS_BookStructure BookStructure = new CLS_BookStructure(AssemblyName, BookInfo, BookName, Template);
-                return BookStructure;
+                return new CLS_BookStructure(AssemblyName, BookInfo, BookName, Template);
             }
             catch (Exception ex)
             {

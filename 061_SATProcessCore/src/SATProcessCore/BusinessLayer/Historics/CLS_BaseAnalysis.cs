@@ -385,8 +385,7 @@ namespace SATProcessCore.BusinessLayer.Historics
                     {
                         ConnectionString = _HistoricProcesses_BAL.CurrentProject.EbookConnectionString
                     };
-                    string rfc = bal.GetCompaniaInfo().Rfc;
-                    return rfc;
+                    return bal.GetCompaniaInfo().Rfc;
                 }
                 catch (Exception e)
                 {

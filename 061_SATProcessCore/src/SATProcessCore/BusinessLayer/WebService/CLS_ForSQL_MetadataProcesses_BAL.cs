@@ -124,8 +124,7 @@ namespace SATProcessCore.BusinessLayer.WebService
                             { satRequest };
                     }
 
-                    var result = VerificateMetadataSATRequests(satRequest, userRequest, companyInfo.Rfc);
-                    return result;
+                    return VerificateMetadataSATRequests(satRequest, userRequest, companyInfo.Rfc);
                 }
 
                 if (userRequest.ByWebScraping)

@@ -419,9 +419,7 @@ namespace SATProcessCore.DataLayer.DownloadCenter
                 }
                 
                  // The value returned by InsertinBook is returned as the new row's num_doc.
-                 var Response = Functions.InsertinBook(BookName, HeaderFields, null, ConnectionString);
-
-                return Response;
+                 return Functions.InsertinBook(BookName, HeaderFields, null, ConnectionString);
             }
             catch (Exception ex)
             {
@@ -475,9 +473,7 @@ namespace SATProcessCore.DataLayer.DownloadCenter
 
                 // The row to change is chosen by Id, the num_doc. The field list holds only column
                 // values.
-                var Response = Functions.UpdateinBook(BookName, HeaderFields, null, SchedulingCompaniesInfo.Id, ConnectionString);
-
-                return Response;
+                return Functions.UpdateinBook(BookName, HeaderFields, null, SchedulingCompaniesInfo.Id, ConnectionString);
             }
             catch (Exception ex)
             {

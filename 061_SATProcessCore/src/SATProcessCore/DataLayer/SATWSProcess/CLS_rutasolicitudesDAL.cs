@@ -273,8 +273,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
                         Fields.Add(new CLS_FieldValues("Total_Intentos", string.Format("{0}", rutasolicitudes.TotalIntentos), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numero));
                         if (!string.IsNullOrEmpty(HeaderTableName))
                         {
-                            var res = Functions.InsertinBook(BookName, Fields, null, ConnectionString);
-                            return res;
+                            return Functions.InsertinBook(BookName, Fields, null, ConnectionString);
                         }
                     }
                 }
@@ -308,8 +307,7 @@ namespace SATProcessCore.DataLayer.SATWSProcess
 
                         if (!string.IsNullOrEmpty(HeaderTableName))
                         {
-                            var res = Functions.UpdateinBook(BookName, Fields, null, rutasolicitudes.Id, ConnectionString);
-                            return res;
+                            return Functions.UpdateinBook(BookName, Fields, null, rutasolicitudes.Id, ConnectionString);
                         }
                     }
                 }

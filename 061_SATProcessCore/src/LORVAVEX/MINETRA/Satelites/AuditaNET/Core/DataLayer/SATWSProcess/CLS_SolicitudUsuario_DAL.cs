@@ -377,8 +377,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     Sql.AppendFormat("SELECT * FROM {0} WHERE {1} > 0 AND {2} <> {3}", this.HeaderTableName,
                         "NUM_DOC", "EstatusSolicitud", Convert.ToInt16(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Completado));
 
-                    DataTable Results = SqlHelper.ExecuteDatatable(Sql.ToString(), this.ConnectionString, 999);
-                    return Results;
+                    return SqlHelper.ExecuteDatatable(Sql.ToString(), this.ConnectionString, 999);
                 }
             }
             catch (Exception EX)
@@ -458,8 +457,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                     // status. The project key is added as a constant column on each row.
                     Sql.AppendFormat("SELECT *, @PROJECT_KEY AS PROJECT_KEY FROM {0} WHERE {1} > 0 AND {2} <> 'Metadatos'", _HeaderTableName, "NUM_DOC", "TipoSolicitud");
 
-                    DataTable Results = SqlHelper.ExecuteDatatable(Sql.ToString(), ConnectionString, 999);
-                    return Results;
+                    return SqlHelper.ExecuteDatatable(Sql.ToString(), ConnectionString, 999);
 
                 }
             }
@@ -504,8 +502,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         this.HeaderTableName, "NUM_DOC", "EstatusSolicitud",
                         Convert.ToInt16(CLS_SolicitudUsuario_Info.Estatus_Solicitud.Completado));
 
-                    DataTable Results = SqlHelper.ExecuteDatatable(Sql.ToString(), this.ConnectionString, 999);
-                    return Results;
+                    return SqlHelper.ExecuteDatatable(Sql.ToString(), this.ConnectionString, 999);
                 }
             }
             catch (Exception EX)
@@ -581,8 +578,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.SATWSProcess
                         _HeaderTableName, "NUM_DOC", "EstatusSolicitud",
                         (short)CLS_SolicitudUsuario_Info.Estatus_Solicitud.Completado);
 
-                    DataTable Results = SqlHelper.ExecuteDatatable(Sql.ToString(), ConnectionString, 999);
-                    return Results;
+                    return SqlHelper.ExecuteDatatable(Sql.ToString(), ConnectionString, 999);
                 }
             }
             catch (Exception EX)
