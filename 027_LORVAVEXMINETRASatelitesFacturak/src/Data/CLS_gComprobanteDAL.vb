@@ -8,7 +8,7 @@ Partial Public Class CLS_gComprobanteDAL
 
     Public Const m_BookName As String = "gComprobanteENC"
     Public Const m_BookDetailName As String = "gComprobanteDET"
-    Private hd As String = String.Empty
+    Private _bookTable As String = String.Empty
     Private _fieldName = New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo.FieldNames
     Private _DetalleFieldName = New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteDetalleInfo.FieldNames
     Private _conn As String
@@ -250,9 +250,9 @@ Partial Public Class CLS_gComprobanteDAL
         oMaestra.ConnectionString = _conn
 
         Try
-            hd = oMaestra.GetHeaderTableName(BookName)
-            If Not String.IsNullOrEmpty(hd) Then
-                Dim dtEncabezados As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelect, hd, Id), ConnectionString, 0)
+            _bookTable = oMaestra.GetHeaderTableName(BookName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
+                Dim dtEncabezados As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelect, _bookTable, Id), ConnectionString, 0)
                 If Not dtEncabezados Is Nothing Then
                     If dtEncabezados.Rows.Count > 0 Then
                         Return GetEntityObjects(dtEncabezados.Rows(0))
@@ -272,9 +272,9 @@ Partial Public Class CLS_gComprobanteDAL
         oMaestra.ConnectionString = _conn
 
         Try
-            hd = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(BookName, conn)
-            If Not String.IsNullOrEmpty(hd) Then
-                Dim dtEncabezados As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelectKeyword, hd, Filtro), conn, 0)
+            _bookTable = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(BookName, conn)
+            If Not String.IsNullOrEmpty(_bookTable) Then
+                Dim dtEncabezados As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelectKeyword, _bookTable, Filtro), conn, 0)
                 If Not dtEncabezados Is Nothing Then
                     If dtEncabezados.Rows.Count > 0 Then
                         Return GetEntityObjects(dtEncabezados.Rows(0))
@@ -294,10 +294,10 @@ Partial Public Class CLS_gComprobanteDAL
         Dim entityObject As New LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo
 
         Try
-            hd = Functions.GetHeaderTableName(BookName)
-            If Not String.IsNullOrEmpty(hd) Then
+            _bookTable = Functions.GetHeaderTableName(BookName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
 
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelect2, hd, FieldName.IdgMaestra, IdgMaestra), _conn)
+                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelect2, _bookTable, FieldName.IdgMaestra, IdgMaestra), _conn)
 
                 If Not dt Is Nothing Then
                     If dt.Rows.Count > 0 Then
@@ -319,9 +319,9 @@ Partial Public Class CLS_gComprobanteDAL
             Dim oMaestra As New CLS_MAESTRA
             oMaestra.ConnectionString = _conn
 
-            hd = oMaestra.GetHeaderTableName(BookName)
-            If Not String.IsNullOrEmpty(hd) Then
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.PanelGridView, hd), ConnectionString)
+            _bookTable = oMaestra.GetHeaderTableName(BookName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
+                Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.PanelGridView, _bookTable), ConnectionString)
                 If Not dt Is Nothing Then
                     If dt.Rows.Count > 0 Then
                         Dim gComprobanteInfoList As New List(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo)
@@ -419,9 +419,9 @@ Partial Public Class CLS_gComprobanteDAL
                     Dim oMaestra As New CLS_MAESTRA
                     oMaestra.ConnectionString = _conn
 
-                    hd = oMaestra.GetHeaderTableName(BookName)
+                    _bookTable = oMaestra.GetHeaderTableName(BookName)
 
-                    If Not String.IsNullOrWhiteSpace(hd) Then
+                    If Not String.IsNullOrWhiteSpace(_bookTable) Then
                         Return Functions.InsertinBook(BookName, headervalues, Detallevalues, ConnectionString)
                     End If
                 End With
@@ -512,9 +512,9 @@ Partial Public Class CLS_gComprobanteDAL
                 Next
 
                 Dim oMaestra As New CLS_MAESTRA
-                hd = oMaestra.GetHeaderTableName(BookName, Transaction)
+                _bookTable = oMaestra.GetHeaderTableName(BookName, Transaction)
 
-                If Not String.IsNullOrWhiteSpace(hd) Then
+                If Not String.IsNullOrWhiteSpace(_bookTable) Then
                     Return Functions.InsertinBook(BookName, headervalues, Detallevalues, Transaction)
                 End If
             End With
@@ -572,9 +572,9 @@ Partial Public Class CLS_gComprobanteDAL
                     Dim oMaestra As New CLS_MAESTRA
                     oMaestra.ConnectionString = _conn
 
-                    hd = oMaestra.GetHeaderTableName(BookName)
+                    _bookTable = oMaestra.GetHeaderTableName(BookName)
 
-                    If Not String.IsNullOrWhiteSpace(hd) Then
+                    If Not String.IsNullOrWhiteSpace(_bookTable) Then
                         Return Functions.InsertinBook(BookName, headervalues, Nothing, ConnectionString)
                     End If
                 End With
@@ -662,9 +662,9 @@ Partial Public Class CLS_gComprobanteDAL
                     Dim oMaestra As New CLS_MAESTRA
                     oMaestra.ConnectionString = _conn
 
-                    hd = oMaestra.GetHeaderTableName(BookName)
+                    _bookTable = oMaestra.GetHeaderTableName(BookName)
 
-                    If Not String.IsNullOrWhiteSpace(hd) Then
+                    If Not String.IsNullOrWhiteSpace(_bookTable) Then
                         Return Functions.UpdateinBook(BookName, headervalues, Detallevalues, gComprobanteInfo.Id, ConnectionString)
                     End If
                 End With
@@ -758,9 +758,9 @@ Partial Public Class CLS_gComprobanteDAL
                 Dim oMaestra As New CLS_MAESTRA
                 oMaestra.ConnectionString = _conn
 
-                hd = oMaestra.GetHeaderTableName(BookName, Transaction)
+                _bookTable = oMaestra.GetHeaderTableName(BookName, Transaction)
 
-                If Not String.IsNullOrWhiteSpace(hd) Then
+                If Not String.IsNullOrWhiteSpace(_bookTable) Then
                     Return Functions.InsertinBook(BookName, headervalues, Detallevalues, Transaction)
                 End If
             End With
@@ -773,9 +773,9 @@ Partial Public Class CLS_gComprobanteDAL
             Dim oMaestra As New CLS_MAESTRA
             oMaestra.ConnectionString = _conn
 
-            hd = oMaestra.GetHeaderTableName(BookName)
-            If Not String.IsNullOrEmpty(hd) Then
-                Return SqlHelper.ExecuteScalar(String.Format(Common.QueryCommands.GenericDelete, hd, Id), ConnectionString, 0)
+            _bookTable = oMaestra.GetHeaderTableName(BookName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
+                Return SqlHelper.ExecuteScalar(String.Format(Common.QueryCommands.GenericDelete, _bookTable, Id), ConnectionString, 0)
             End If
         Catch ex As Exception
             Throw New System.Exception(ex.Message)
@@ -789,13 +789,13 @@ Partial Public Class CLS_gComprobanteDAL
             Dim oMaestra As New CLS_MAESTRA
             oMaestra.ConnectionString = _conn
 
-            Dim sp As String = oMaestra.GetDetailTableName(BookName)
-            hd = oMaestra.GetHeaderTableName(BookName)
-            Dim hm As String = oMaestra.GetHeaderTableName("CLS_MAESTRA")
+            Dim detailTable As String = oMaestra.GetDetailTableName(BookName)
+            _bookTable = oMaestra.GetHeaderTableName(BookName)
+            Dim maestraHeaderTable As String = oMaestra.GetHeaderTableName("CLS_MAESTRA")
 
-            If Not String.IsNullOrEmpty(sp) Then
-                If Not String.IsNullOrEmpty(hd) Then
-                    strSQL = String.Empty.Replace(Common.DBTokenConst.gComprobanteEnc, hd).Replace(Common.DBTokenConst.gComprobanteDet, sp).Replace(Common.DBTokenConst.CLS_MAESTRA, hm).ToString()
+            If Not String.IsNullOrEmpty(detailTable) Then
+                If Not String.IsNullOrEmpty(_bookTable) Then
+                    strSQL = String.Empty.Replace(Common.DBTokenConst.gComprobanteEnc, _bookTable).Replace(Common.DBTokenConst.gComprobanteDet, detailTable).Replace(Common.DBTokenConst.CLS_MAESTRA, maestraHeaderTable).ToString()
                 End If
             End If
         Catch ex As Exception
@@ -809,12 +809,12 @@ Partial Public Class CLS_gComprobanteDAL
         Dim oMaestra As New CLS_MAESTRA
         oMaestra.ConnectionString = _conn
 
-        hd = Functions.GetHeaderTableName(BookName)
-        If Not String.IsNullOrEmpty(hd) Then
+        _bookTable = Functions.GetHeaderTableName(BookName)
+        If Not String.IsNullOrEmpty(_bookTable) Then
             Dim SQL As New StringBuilder
 
-            SQL.AppendLine(String.Format(Common.QueryCommands.DropIndex, hd))
-            SQL.AppendLine(String.Format(Common.QueryCommands.CreateNonClusteredIndex, hd, FieldName.IdgMaestra))
+            SQL.AppendLine(String.Format(Common.QueryCommands.DropIndex, _bookTable))
+            SQL.AppendLine(String.Format(Common.QueryCommands.CreateNonClusteredIndex, _bookTable, FieldName.IdgMaestra))
 
             SqlHelper.ExecuteNonQuery(SQL.ToString(), ConnectionString, 900)
 
@@ -828,12 +828,12 @@ Partial Public Class CLS_gComprobanteDAL
         Dim oMaestra As New CLS_MAESTRA
         oMaestra.ConnectionString = _conn
 
-        hd = Functions.GetHeaderTableName(BookName)
-        If Not String.IsNullOrEmpty(hd) Then
+        _bookTable = Functions.GetHeaderTableName(BookName)
+        If Not String.IsNullOrEmpty(_bookTable) Then
             Dim SQL As New StringBuilder
 
-            SQL.AppendLine(String.Format(Common.QueryCommands.DropIndexIncluding, hd))
-            SQL.AppendLine(String.Format(Common.QueryCommands.CreateNonClusteredIndexIncluding, hd, FieldName.CfdiRelacionadoTipoRelacion, FieldName.FechaTimbrado, FieldName.Id, FieldName.UUID, FieldName.CfdiRelacionadoUUID))
+            SQL.AppendLine(String.Format(Common.QueryCommands.DropIndexIncluding, _bookTable))
+            SQL.AppendLine(String.Format(Common.QueryCommands.CreateNonClusteredIndexIncluding, _bookTable, FieldName.CfdiRelacionadoTipoRelacion, FieldName.FechaTimbrado, FieldName.Id, FieldName.UUID, FieldName.CfdiRelacionadoUUID))
 
             SqlHelper.ExecuteNonQuery(SQL.ToString(), ConnectionString, 900)
 
@@ -869,9 +869,9 @@ Partial Public Class CLS_gComprobanteDAL
         oMaestra.ConnectionString = _conn
 
         Try
-            hd = oMaestra.GetHeaderTableName(BookName)
-            If Not String.IsNullOrEmpty(hd) Then
-                Dim dtEncabezados As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelect2, hd, FieldName.IdgMaestra, IdgMaestra), _conn)
+            _bookTable = oMaestra.GetHeaderTableName(BookName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
+                Dim dtEncabezados As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelect2, _bookTable, FieldName.IdgMaestra, IdgMaestra), _conn)
                 If Not dtEncabezados Is Nothing Then
                     If dtEncabezados.Rows.Count > 0 Then
                         Return GetEntityObjects(dtEncabezados.Rows(0))
@@ -973,11 +973,11 @@ Partial Public Class CLS_gComprobanteDAL
             Dim oMaestra As New CLS_MAESTRA
             oMaestra.ConnectionString = _conn
 
-            hd = oMaestra.GetDetailTableName(BookDetailName)
-            If Not String.IsNullOrEmpty(hd) Then
+            _bookTable = oMaestra.GetDetailTableName(BookDetailName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
 
                 If gComprobanteId > 0 Then
-                    Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelectDetail, hd, gComprobanteId), ConnectionString)
+                    Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelectDetail, _bookTable, gComprobanteId), ConnectionString)
                     If Not dt Is Nothing Then
                         If dt.Rows.Count > 0 Then
                             Dim Detalle As New List(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteDetalleInfo)
@@ -1004,11 +1004,11 @@ Partial Public Class CLS_gComprobanteDAL
             Dim oMaestra As New CLS_MAESTRA
             oMaestra.ConnectionString = _conn
 
-            hd = oMaestra.GetDetailTableName(NombreTablaeFacts)
-            If Not String.IsNullOrEmpty(hd) Then
+            _bookTable = oMaestra.GetDetailTableName(NombreTablaeFacts)
+            If Not String.IsNullOrEmpty(_bookTable) Then
 
                 If gComprobanteId > 0 Then
-                    Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelectDetail, hd, gComprobanteId), ConnectionString)
+                    Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format(Common.QueryCommands.GenericSelectDetail, _bookTable, gComprobanteId), ConnectionString)
                     If Not dt Is Nothing Then
                         If dt.Rows.Count > 0 Then
                             Dim Detalle As New List(Of LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteDetalleInfo)

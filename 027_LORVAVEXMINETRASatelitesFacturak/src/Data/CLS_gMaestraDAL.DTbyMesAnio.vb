@@ -12,26 +12,26 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Namespace Data
 
     Partial Public Class CLS_gMaestraDAL
-        Private hg As String
-        Private hi As String
+        Private _bookTable As String
+        Private _lookupConnectionString As String
 
 #Region "Metodos Sobreescritibles"
         Public Function GetImpuestosbyMesAñoSum3_3(Mes As String, Anio As Integer, Optional Origen As String = "'Clientes','Proveedores','Recibos de Nómina'") As DataTable
             Try
                 Dim eBOOKsql As New CLS_MAESTRA
-                eBOOKsql.ConnectionString = hi
-                Me.hg = eBOOKsql.GetHeaderTableName(BookName)
+                eBOOKsql.ConnectionString = _lookupConnectionString
+                Me._bookTable = eBOOKsql.GetHeaderTableName(BookName)
 
                 Dim ImpuestosTName As String = eBOOKsql.GetHeaderTableName("Impuestos")
                 Dim RecepTableName As String = eBOOKsql.GetHeaderTableName("Recepcion")
 
-                If Not String.IsNullOrEmpty(Me.hg) Then
+                If Not String.IsNullOrEmpty(Me._bookTable) Then
                     Dim xSQL As String
 
                     xSQL = xSQL.Replace("<Mes>", Mes)
                     xSQL = xSQL.Replace("<Año>", Anio)
                     xSQL = xSQL.Replace("<Origen>", Origen)
-                    xSQL = xSQL.Replace("Proveedores", Me.hg)
+                    xSQL = xSQL.Replace("Proveedores", Me._bookTable)
                     xSQL = xSQL.Replace("Impuestos", ImpuestosTName)
                     xSQL = xSQL.Replace("Recepcion", RecepTableName)
 
@@ -52,10 +52,10 @@ Namespace Data
 
             Try
                 Dim eBOOKsql As New CLS_MAESTRA
-                eBOOKsql.ConnectionString = hi
+                eBOOKsql.ConnectionString = _lookupConnectionString
                 Dim xSQL As String
-                Me.hg = eBOOKsql.GetHeaderTableName(BookName)
-                If Not String.IsNullOrEmpty(Me.hg) Then
+                Me._bookTable = eBOOKsql.GetHeaderTableName(BookName)
+                If Not String.IsNullOrEmpty(Me._bookTable) Then
                     xSQL = xSQL.Replace("<Mes>", Mes)
                     xSQL = xSQL.Replace("<Año>", Anio)
                     xSQL = xSQL.Replace("<Origen>", Origen)
@@ -77,20 +77,20 @@ Namespace Data
         Public Function GetFacturasAndImpuestosbyMesAñoSum3_3(Mes As String, Anio As Integer, Optional Origen As String = "'Clientes','Proveedores','Recibos de Nómina'") As DataTable
             Try
                 Dim eBOOKsql As New CLS_MAESTRA
-                eBOOKsql.ConnectionString = hi
+                eBOOKsql.ConnectionString = _lookupConnectionString
                 Dim tmp As New Satelites.Facturak.Business.CLS_ReciboBAL
-                Me.hg = eBOOKsql.GetHeaderTableName(BookName)
+                Me._bookTable = eBOOKsql.GetHeaderTableName(BookName)
 
                 Dim ImpuestosTName As String = eBOOKsql.GetHeaderTableName("Impuestos")
                 Dim RecepTableName As String = eBOOKsql.GetHeaderTableName("Recepcion")
 
-                If Not String.IsNullOrEmpty(Me.hg) Then
+                If Not String.IsNullOrEmpty(Me._bookTable) Then
                     Dim xSQL As String
 
                     xSQL = xSQL.Replace("<Mes>", Mes)
                     xSQL = xSQL.Replace("<Año>", Anio)
                     xSQL = xSQL.Replace("<Origen>", Origen)
-                    xSQL = xSQL.Replace("Proveedores", Me.hg)
+                    xSQL = xSQL.Replace("Proveedores", Me._bookTable)
                     xSQL = xSQL.Replace("Impuestos", ImpuestosTName)
                     xSQL = xSQL.Replace("Recepcion", RecepTableName)
 
@@ -111,9 +111,9 @@ Namespace Data
             Dim fields As New System.Text.StringBuilder
             Try
                 Dim eBOOKsql As New CLS_MAESTRA
-                eBOOKsql.ConnectionString = hi
-                Me.hg = eBOOKsql.GetHeaderTableName(BookName)
-                If Not String.IsNullOrEmpty(Me.hg) Then
+                eBOOKsql.ConnectionString = _lookupConnectionString
+                Me._bookTable = eBOOKsql.GetHeaderTableName(BookName)
+                If Not String.IsNullOrEmpty(Me._bookTable) Then
                     fields.AppendLine(String.Format("select {0}, {1}, {2}, {3}, {4},", FieldName.ID, FieldName.AgrupacionId,
                                                        FieldName.Año, FieldName.Cancelado, FieldName.CanceladoContabilizado))
                     fields.AppendLine(String.Format("{0}, {1}, {2}, {3},", FieldName.ClaveNomina, FieldName.FechaFacturacion, FieldName.FechaGeneracionPoliza, FieldName.FechaPago))
@@ -133,7 +133,7 @@ Namespace Data
                         fields.AppendLine(String.Format(", {0}", FieldName.XML))
                     End If
 
-                    fields.AppendLine(String.Format("from {0} where {3}='{1}' and {4}={2}", hg, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
+                    fields.AppendLine(String.Format("from {0} where {3}='{1}' and {4}={2}", _bookTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
 
                     Dim dt As DataTable = SqlHelper.ExecuteDatatable(fields.ToString, Me.ConnectionString)
                     If dt IsNot Nothing Then
@@ -155,11 +155,11 @@ Namespace Data
             Dim fields As New System.Text.StringBuilder
             Try
                 Dim eBOOKsql As New CLS_MAESTRA
-                eBOOKsql.ConnectionString = hi
+                eBOOKsql.ConnectionString = _lookupConnectionString
 
-                Me.hg = eBOOKsql.GetHeaderTableName(BookName)
+                Me._bookTable = eBOOKsql.GetHeaderTableName(BookName)
 
-                If Not String.IsNullOrEmpty(Me.hg) Then
+                If Not String.IsNullOrEmpty(Me._bookTable) Then
 
                     Dim filtroSerie As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
                     Dim filtroFolio As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
@@ -194,7 +194,7 @@ Namespace Data
                     fields.AppendLine(String.Format("{0},", FieldName.VersionCFDI))
                     fields.AppendLine(String.Format("{0},", FieldName.FormaDePago))
                     fields.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
-                    fields.AppendLine(String.Format("from {0} where {3}='{1}' and {4}={2}", hg, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
+                    fields.AppendLine(String.Format("from {0} where {3}='{1}' and {4}={2}", _bookTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
                     '1. FieldName.Origen, 2. Origen 3. f2
                     fields.AppendLine(String.Format("and {0} in ({1}) {2}", FieldName.Origen, Origen, f2))
 
@@ -224,9 +224,9 @@ Namespace Data
             Dim fields As New System.Text.StringBuilder
             Try
                 Dim eBOOKsql As New CLS_MAESTRA
-                eBOOKsql.ConnectionString = hi
-                Me.hg = eBOOKsql.GetHeaderTableName(BookName)
-                If Not String.IsNullOrEmpty(Me.hg) Then
+                eBOOKsql.ConnectionString = _lookupConnectionString
+                Me._bookTable = eBOOKsql.GetHeaderTableName(BookName)
+                If Not String.IsNullOrEmpty(Me._bookTable) Then
 
                     Dim filtroSerie As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
                     Dim filtroFolio As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
@@ -262,7 +262,7 @@ Namespace Data
                     fields.AppendLine(String.Format("{0}", FieldName.FormaDePago))
                     fields.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
                     fields.AppendLine(String.Format(""))
-                    fields.AppendLine(String.Format("from {0} where mes='{1}' and año={2}", hg, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
+                    fields.AppendLine(String.Format("from {0} where mes='{1}' and año={2}", _bookTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
                     '1. FieldName.Origen, 2. Origen 3. f2
                     fields.AppendLine(String.Format("and {0} in ({1}) {2}", FieldName.Origen, Origen, f2))
 

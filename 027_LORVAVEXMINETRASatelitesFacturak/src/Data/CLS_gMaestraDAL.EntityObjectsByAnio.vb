@@ -55,14 +55,14 @@ Partial Public Class CLS_gMaestraDAL
 	Public Function GetDTbyAño(Anio As Integer) As DataTable
 		Try
 			Dim _CLS_MAESTRA As New CLS_MAESTRA()
-			' The table name is resolved through hi, while the query itself runs on
+			' The table name is resolved through _lookupConnectionString, while the query itself runs on
 			' ConnectionString.
-			_CLS_MAESTRA.ConnectionString = hi
-			hg = _CLS_MAESTRA.GetHeaderTableName(BookName)
-			If Not String.IsNullOrEmpty(hg) Then
+			_CLS_MAESTRA.ConnectionString = _lookupConnectionString
+			_bookTable = _CLS_MAESTRA.GetHeaderTableName(BookName)
+			If Not String.IsNullOrEmpty(_bookTable) Then
 				' Anio is an Integer, so it is formatted as bare digits; e.g. 2023 gives WHERE
 				' Año=2023.
-				Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE Año={1} ORDER BY {2}", hg, Anio, FieldName.Año), ConnectionString)
+				Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE Año={1} ORDER BY {2}", _bookTable, Anio, FieldName.Año), ConnectionString)
 				If dt IsNot Nothing Then
 					' An empty result also comes back as Nothing rather than as an empty table.
 					If dt.Rows.Count > 0 Then Return dt
@@ -76,11 +76,11 @@ Partial Public Class CLS_gMaestraDAL
 	Public Function GetDTbyAño(Anio As Integer, FieldName As CLS_gMaestraInfo.FieldNames) As DataTable
 		Try
 			Dim _CLS_MAESTRA As New CLS_MAESTRA()
-			_CLS_MAESTRA.ConnectionString = hi
-			hg = _CLS_MAESTRA.GetHeaderTableName(BookName)
-			If Not String.IsNullOrEmpty(hg) Then
+			_CLS_MAESTRA.ConnectionString = _lookupConnectionString
+			_bookTable = _CLS_MAESTRA.GetHeaderTableName(BookName)
+			If Not String.IsNullOrEmpty(_bookTable) Then
 				' Rows come back without ORDER BY, unlike the one-argument overload.
-				Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE Año={1}", hg, Anio), ConnectionString)
+				Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE Año={1}", _bookTable, Anio), ConnectionString)
 				If dt IsNot Nothing Then
 					If dt.Rows.Count > 0 Then Return dt
 				End If
@@ -96,12 +96,12 @@ Partial Public Class CLS_gMaestraDAL
 	Public Overridable Function GetEntityObjectsNoContablilizadas() As List(Of CLS_gMaestraInfo)
 		Try
 			Dim _CLS_MAESTRA As New CLS_MAESTRA()
-			_CLS_MAESTRA.ConnectionString = hi
+			_CLS_MAESTRA.ConnectionString = _lookupConnectionString
 			' Always reads the "Importadas" book, not BookName.
-			hg = _CLS_MAESTRA.GetHeaderTableName("Importadas")
-			If Not String.IsNullOrEmpty(hg) Then
+			_bookTable = _CLS_MAESTRA.GetHeaderTableName("Importadas")
+			If Not String.IsNullOrEmpty(_bookTable) Then
 				Dim sql As New StringBuilder
-				sql.AppendLine(String.Format("SELECT * FROM {0}", hg))
+				sql.AppendLine(String.Format("SELECT * FROM {0}", _bookTable))
 				' An invoice counts as not posted only when both the cancel-posted flag is 0 and
 				' PolizaFecha still holds the 1900-01-01 placeholder.
 				sql.AppendLine("WHERE CanceladoContabilizado = 0 AND PolizaFecha = '01-01-1900'")
@@ -211,11 +211,11 @@ Partial Public Class CLS_gMaestraDAL
 					FieldValues.Add(New CLS_FieldValues(FieldName.Observaciones5, .Observaciones5, ModEnums.FieldType.Varchar))
 
 					Dim _CLS_MAESTRA As New CLS_MAESTRA()
-					' Uses the conn argument, not hi, for the lookup.
+					' Uses the conn argument, not _lookupConnectionString, for the lookup.
 					_CLS_MAESTRA.ConnectionString = conn
-					hg = _CLS_MAESTRA.GetHeaderTableName("Importadas")
+					_bookTable = _CLS_MAESTRA.GetHeaderTableName("Importadas")
 					' The resolved name only gates the insert; the row is written by book name.
-					If Not String.IsNullOrWhiteSpace(hg) Then
+					If Not String.IsNullOrWhiteSpace(_bookTable) Then
 						Return Functions.InsertinBook("Importadas", FieldValues, Nothing, conn)
 					End If
 				End With

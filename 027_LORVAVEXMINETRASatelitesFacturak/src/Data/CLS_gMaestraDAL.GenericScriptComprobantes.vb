@@ -91,11 +91,11 @@ Partial Public Class CLS_gMaestraDAL
             Dim LookingFor As eBOOK.DataLayer.CLS_MAESTRA
             LookingFor = New eBOOK.DataLayer.CLS_MAESTRA()
             LookingFor.ConnectionString = ConexionFenreVik
-            ' hg is an instance field, so each call overwrites the table name left by the previous
+            ' _bookTable is an instance field, so each call overwrites the table name left by the previous
             ' call on the same object.
-            hg = LookingFor.GetHeaderTableName(BookName)
-            If Not String.IsNullOrEmpty(hg) Then
-                dt = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where {1} = '{2}'", hg, "UUID", Replace(UUID, "'", "''")), ConexionFenreVik, 0)
+            _bookTable = LookingFor.GetHeaderTableName(BookName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
+                dt = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where {1} = '{2}'", _bookTable, "UUID", Replace(UUID, "'", "''")), ConexionFenreVik, 0)
             End If
             If dt Is Nothing Then
             Else

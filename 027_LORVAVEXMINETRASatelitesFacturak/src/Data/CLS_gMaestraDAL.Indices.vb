@@ -164,16 +164,16 @@ Partial Public Class CLS_gMaestraDAL
     ''' </summary>
     Public Function BuidQueryAnioMesOrigenIndex() As String
         Dim strQuery As String
-        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = hi}
-        ' Each Build method overwrites the shared field hg with the resolved table name.
-        hg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
-        If Not String.IsNullOrEmpty(hg) Then
+        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = _lookupConnectionString}
+        ' Each Build method overwrites the shared field _bookTable with the resolved table name.
+        _bookTable = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
+        If Not String.IsNullOrEmpty(_bookTable) Then
 
             With New Text.StringBuilder
                 ' The index name embeds the table name, giving each book its own index. Running
                 ' the statement twice on the same table fails because the name already exists.
-                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_FechaCancelado_AnioMesOrigen_{0}]", hg))
-                .AppendLine(String.Format("ON {0} ([{1}], [{2}], [{3}])", hg, Me.FieldName.Año, Me.FieldName.Mes, Me.FieldName.Origen))
+                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_FechaCancelado_AnioMesOrigen_{0}]", _bookTable))
+                .AppendLine(String.Format("ON {0} ([{1}], [{2}], [{3}])", _bookTable, Me.FieldName.Año, Me.FieldName.Mes, Me.FieldName.Origen))
                 strQuery = .ToString
             End With
         Else
@@ -198,14 +198,14 @@ Partial Public Class CLS_gMaestraDAL
     ''' </summary>
     Public Function BuildQueryResumenAnualIndex() As String
         Dim strQuery As String
-        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = hi}
-        hg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
-        If Not String.IsNullOrEmpty(hg) Then
+        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = _lookupConnectionString}
+        _bookTable = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
+        If Not String.IsNullOrEmpty(_bookTable) Then
 
             With New Text.StringBuilder
-                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_Resume_{0}]", hg))
+                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_Resume_{0}]", _bookTable))
                 .AppendLine(String.Format("ON {0} ([{1}], [{2}], [{3}], [{4}], [{5}], [{6}], [{7}], [{8}],[{9}],[{10}],[{11}]) include (Folio)",
-                                          hg, Me.FieldName.Cancelado, Me.FieldName.Origen, Me.FieldName.TipoComprobante, Me.FieldName.AgrupacionId, Me.FieldName.ID, Me.FieldName.Moneda, Me.FieldName.FechaFacturacion, Me.FieldName.Iva, Me.FieldName.Subtotal, Me.FieldName.Total, Me.FieldName.TipoDeCambio))
+                                          _bookTable, Me.FieldName.Cancelado, Me.FieldName.Origen, Me.FieldName.TipoComprobante, Me.FieldName.AgrupacionId, Me.FieldName.ID, Me.FieldName.Moneda, Me.FieldName.FechaFacturacion, Me.FieldName.Iva, Me.FieldName.Subtotal, Me.FieldName.Total, Me.FieldName.TipoDeCambio))
                 strQuery = .ToString
             End With
         Else
@@ -230,18 +230,18 @@ Partial Public Class CLS_gMaestraDAL
     ''' </summary>
     Public Function BuildQueryComprobantesImportadosIndex() As String
         Dim strQuery As String
-        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = hi}
-        hg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
-        If Not String.IsNullOrEmpty(hg) Then
+        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = _lookupConnectionString}
+        _bookTable = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
+        If Not String.IsNullOrEmpty(_bookTable) Then
 
             With New Text.StringBuilder
-                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_ComprobantesImportados_{0}]", hg))
-                ' Unlike the first two indexes, the table is written as [dbo].[name], so hg must
+                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_ComprobantesImportados_{0}]", _bookTable))
+                ' Unlike the first two indexes, the table is written as [dbo].[name], so _bookTable must
                 ' be a bare table name with no schema or brackets. Placeholders {1} to {39} map
                 ' one-to-one to the arguments that follow; a missing argument throws
                 ' FormatException while the text is built.
                 .AppendLine(String.Format("ON [dbo].[{0}] ([{1}], [{2}], [{3}], [{4}], [{5}], [{6}], [{7}], [{8}], [{9}], [{10}], [{11}], [{12}], [{13}], [{14}], [{15}], [{16}], [{17}], [{18}], [{19}], [{20}], [{21}], [{22}], [{23}], [{24}], [{25}], [{26}], [{27}], [{28}], [{29}], [{30}], [{31}], [{32}]) INCLUDE ([{33}], [{34}], [{35}], [{36}], [{37}], [{38}], [{39}])",
-                                          hg, Me.FieldName.Mes, Me.FieldName.Origen, Me.FieldName.Año, Me.FieldName.ID, Me.FieldName.TipoComprobante, Me.FieldName.Folio, Me.FieldName.RazonSocialEmisor, Me.FieldName.RazonSocialReceptor, Me.FieldName.RFCEmisor, Me.FieldName.RFCReceptor, Me.FieldName.Serie, Me.FieldName.uuid, Me.FieldName.Moneda, Me.FieldName.Informacion, Me.FieldName.ClaveNomina, Me.FieldName.TipoNomina, Me.FieldName.PeriodicidadPago, Me.FieldName.AcuseCancelado, Me.FieldName.VersionCFDI,
+                                          _bookTable, Me.FieldName.Mes, Me.FieldName.Origen, Me.FieldName.Año, Me.FieldName.ID, Me.FieldName.TipoComprobante, Me.FieldName.Folio, Me.FieldName.RazonSocialEmisor, Me.FieldName.RazonSocialReceptor, Me.FieldName.RFCEmisor, Me.FieldName.RFCReceptor, Me.FieldName.Serie, Me.FieldName.uuid, Me.FieldName.Moneda, Me.FieldName.Informacion, Me.FieldName.ClaveNomina, Me.FieldName.TipoNomina, Me.FieldName.PeriodicidadPago, Me.FieldName.AcuseCancelado, Me.FieldName.VersionCFDI,
                                           Me.FieldName.FormaDePago, Me.FieldName.MetodoDePago, Me.FieldName.FechaTimbrado, Me.FieldName.FechaPago, Me.FieldName.FechaGeneracionPoliza, Me.FieldName.FechaFacturacion, Me.FieldName.PolizaGenerada, Me.FieldName.AgrupacionId, Me.FieldName.IdPDF, Me.FieldName.Iva, Me.FieldName.Subtotal, Me.FieldName.Total, Me.FieldName.Cancelado, Me.FieldName.TipoDeCambio, Me.FieldName.IsValid, Me.FieldName.CanceladoContabilizado, Me.FieldName.Descuento, Me.FieldName.ISHPorcentaje, Me.FieldName.ISHImporte, Me.FieldName.MontoPago))
                 strQuery = .ToString
             End With
@@ -268,16 +268,16 @@ Partial Public Class CLS_gMaestraDAL
     ''' </summary>
     Public Function BuildQueryComprobantesConPagoIndex() As String
         Dim strQuery As String
-        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = hi}
-        hg = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
-        If Not String.IsNullOrEmpty(hg) Then
+        Dim objMaestraDAL As CLS_MAESTRA = New CLS_MAESTRA() With {.ConnectionString = _lookupConnectionString}
+        _bookTable = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.GetHeaderTableName(Me.BookName)
+        If Not String.IsNullOrEmpty(_bookTable) Then
 
             With New Text.StringBuilder
-                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_ComprobantesConPago_{0}]", hg))
+                .AppendLine(String.Format("CREATE NONCLUSTERED INDEX [idx_Index_ComprobantesConPago_{0}]", _bookTable))
                 ' Placeholders {1} to {33} must stay in step with the 33 column arguments. Adding
                 ' a column means adding both a placeholder and an argument.
                 .AppendLine(String.Format("ON [dbo].[{0}] ([{1}], [{2}], [{3}], [{4}], [{5}], [{6}], [{7}], [{8}], [{9}], [{10}], [{11}], [{12}], [{13}], [{14}], [{15}], [{16}], [{17}], [{18}], [{19}], [{20}], [{21}], [{22}], [{23}], [{24}], [{25}], [{26}], [{27}], [{28}], [{29}], [{30}], [{31}], [{32}]) INCLUDE ([{33}])",
-                                          hg, Me.FieldName.Origen, Me.FieldName.Mes, Me.FieldName.Año, Me.FieldName.ID, Me.FieldName.TipoComprobante, Me.FieldName.Folio, Me.FieldName.RazonSocialEmisor, Me.FieldName.RazonSocialReceptor, Me.FieldName.RFCEmisor, Me.FieldName.RFCReceptor, Me.FieldName.Serie, Me.FieldName.uuid, Me.FieldName.Moneda, Me.FieldName.ClaveNomina, Me.FieldName.TipoNomina, Me.FieldName.PeriodicidadPago, Me.FieldName.VersionCFDI,
+                                          _bookTable, Me.FieldName.Origen, Me.FieldName.Mes, Me.FieldName.Año, Me.FieldName.ID, Me.FieldName.TipoComprobante, Me.FieldName.Folio, Me.FieldName.RazonSocialEmisor, Me.FieldName.RazonSocialReceptor, Me.FieldName.RFCEmisor, Me.FieldName.RFCReceptor, Me.FieldName.Serie, Me.FieldName.uuid, Me.FieldName.Moneda, Me.FieldName.ClaveNomina, Me.FieldName.TipoNomina, Me.FieldName.PeriodicidadPago, Me.FieldName.VersionCFDI,
                                           Me.FieldName.FormaDePago, Me.FieldName.MetodoDePago, Me.FieldName.FechaTimbrado, Me.FieldName.FechaPago, Me.FieldName.FechaFacturacion, Me.FieldName.AgrupacionId, Me.FieldName.IdPDF, Me.FieldName.Iva, Me.FieldName.Subtotal, Me.FieldName.Total, Me.FieldName.Cancelado, Me.FieldName.TipoDeCambio, Me.FieldName.IsValid, Me.FieldName.Descuento, Me.FieldName.ISHPorcentaje, Me.FieldName.ISHImporte))
                 strQuery = .ToString
             End With

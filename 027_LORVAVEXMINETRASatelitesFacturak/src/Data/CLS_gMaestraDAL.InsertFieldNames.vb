@@ -81,16 +81,16 @@ Partial Public Class CLS_gMaestraDAL
                 varFieldValues.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues(FieldName.Observaciones5, .Observaciones5, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                 Dim varBook As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
 
-                ' The lookup object reads the header table name through hi, but the insert itself
+                ' The lookup object reads the header table name through _lookupConnectionString, but the insert itself
                 ' uses ConnectionString. Both should point at the same database.
-                varBook.ConnectionString = hi
+                varBook.ConnectionString = _lookupConnectionString
 
 
-                ' The header table name is stored in hg, so it keeps the last looked-up value
+                ' The header table name is stored in _bookTable, so it keeps the last looked-up value
                 ' after the call. A blank or whitespace name means nothing is written.
-                hg = varBook.GetHeaderTableName(BookName)
-                If Not String.IsNullOrWhiteSpace(hg) Then
-                    ' The table is named by BookName. The name read into hg only acts as a gate
+                _bookTable = varBook.GetHeaderTableName(BookName)
+                If Not String.IsNullOrWhiteSpace(_bookTable) Then
+                    ' The table is named by BookName. The name read into _bookTable only acts as a gate
                     ' that decides whether the insert runs.
                     Return CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, varFieldValues, Nothing, ConnectionString)
                 End If

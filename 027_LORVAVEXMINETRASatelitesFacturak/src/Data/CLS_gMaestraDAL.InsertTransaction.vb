@@ -88,11 +88,11 @@ Partial Public Class CLS_gMaestraDAL
 
                 ' The header lookup runs on the same transaction as the insert. Whether anything
                 ' is written depends only on whether it returns a non-blank name.
-                hg = CLS_MAESTRA.GetHeaderTableName(CoreFoundation.My.Resources.gMaestraTableResources.TableName, Transaction)
+                _bookTable = CLS_MAESTRA.GetHeaderTableName(CoreFoundation.My.Resources.gMaestraTableResources.TableName, Transaction)
 
                 ' A Nothing, empty or whitespace-only header name means the table is not
                 ' registered. Nothing is inserted and 0 is returned.
-                If Not String.IsNullOrWhiteSpace(hg) Then
+                If Not String.IsNullOrWhiteSpace(_bookTable) Then
                     Result = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CoreFoundation.My.Resources.gMaestraTableResources.TableName, ListadeInserts, Nothing, Transaction)
                 Else
                     gMaestraInfo = Nothing
@@ -179,11 +179,11 @@ Partial Public Class CLS_gMaestraDAL
                     ' The connection string has to be set before the lookup, because this overload
                     ' of GetHeaderTableName takes no transaction.
                     CLS_MAESTRA.ConnectionString = conn
-                    hg = CLS_MAESTRA.GetHeaderTableName(CoreFoundation.My.Resources.gMaestraTableResources.TableName)
+                    _bookTable = CLS_MAESTRA.GetHeaderTableName(CoreFoundation.My.Resources.gMaestraTableResources.TableName)
 
                     ' A Nothing, empty or whitespace-only header name means nothing is updated and
                     ' 0 is returned.
-                    If Not String.IsNullOrWhiteSpace(hg) Then
+                    If Not String.IsNullOrWhiteSpace(_bookTable) Then
                         Result = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(CoreFoundation.My.Resources.gMaestraTableResources.TableName, ListadeInserts, Nothing, .ID, conn)
                     Else
                         gMaestraInfo = Nothing

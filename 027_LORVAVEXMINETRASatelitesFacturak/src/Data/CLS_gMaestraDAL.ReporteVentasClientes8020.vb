@@ -9,7 +9,7 @@ Namespace Data
             Dim TablaMaestra2013 As String
             Dim TablaMaestra As String
 
-            Dim Constructor = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = hi}
+            Dim Constructor = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = _lookupConnectionString}
             TablaMaestra2012 = Constructor.GetHeaderTableName(Global.p.a(917102267))
             TablaMaestra2013 = Constructor.GetHeaderTableName(Global.p.a(917102214))
             TablaMaestra = Constructor.GetHeaderTableName(Global.p.a(917076025))
@@ -90,7 +90,7 @@ Namespace Data
             Dim TablaMaestra2012 As String
             Dim TablaMaestra2013 As String
             Dim TablaMaestra As String
-            Dim Constructor = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = hi}
+            Dim Constructor = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = _lookupConnectionString}
             TablaMaestra2012 = Constructor.GetHeaderTableName(Global.p.a(917102267))
             TablaMaestra2013 = Constructor.GetHeaderTableName(Global.p.a(917102214))
             TablaMaestra = Constructor.GetHeaderTableName(Global.p.a(917076025))
@@ -171,7 +171,7 @@ Namespace Data
         Private Function GetReporteAuxiliarScript3(tipocambio As String) As String
             Dim TablaMaestra2012 As String
             Dim TablaMaestra As String
-            Dim Constructor = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = hi}
+            Dim Constructor = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = _lookupConnectionString}
             TablaMaestra2012 = Constructor.GetHeaderTableName(Global.p.a(917102267))
             Constructor.GetHeaderTableName(Global.p.a(917102214))
             TablaMaestra = Constructor.GetHeaderTableName(Global.p.a(917076025))

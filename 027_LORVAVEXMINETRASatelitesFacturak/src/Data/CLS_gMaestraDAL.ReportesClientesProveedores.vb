@@ -259,14 +259,14 @@ Partial Public Class CLS_gMaestraDAL
         Try
             Dim DB As New CLS_MAESTRA
             Dim Dt As DataTable
-            DB.ConnectionString = hi
-            ' hg lives on the instance, so each call overwrites the table name left by the
+            DB.ConnectionString = _lookupConnectionString
+            ' _bookTable lives on the instance, so each call overwrites the table name left by the
             ' previous one.
-            hg = DB.GetHeaderTableName(gBookName)
-            If Not String.IsNullOrEmpty(hg) Then
+            _bookTable = DB.GetHeaderTableName(gBookName)
+            If Not String.IsNullOrEmpty(_bookTable) Then
                 ' When a UUID appears more than once, only the row with the latest LASTMOVEMENT is
                 ' read. The UUID has its single quotes doubled before it goes into the literal.
-                Dt = SqlHelper.ExecuteDatatable(String.Format("SELECT TOP 1 * FROM {0} WHERE {1}='{2}' ORDER BY LASTMOVEMENT DESC", hg, FieldName.uuid, Replace(UUID, "'", "''")), Me.ConnectionString, 0)
+                Dt = SqlHelper.ExecuteDatatable(String.Format("SELECT TOP 1 * FROM {0} WHERE {1}='{2}' ORDER BY LASTMOVEMENT DESC", _bookTable, FieldName.uuid, Replace(UUID, "'", "''")), Me.ConnectionString, 0)
                 If Not Dt Is Nothing Then
                     If Dt.Rows.Count > 0 Then
                         Return GetEntityObjects(Dt.Rows(0))

@@ -70,15 +70,15 @@ Partial Public Class CLS_gMaestraDAL
                     fields.Add(New CLS_FieldValues(Global.p.a(917102389), gMaestraInfo.MontoPago, ModEnums.FieldType.TypeNumeric))
                     fields.Add(New CLS_FieldValues(Global.p.a(917102325), gMaestraInfo.LugarExpedicion, ModEnums.FieldType.TypeString))
                     Dim gMaestraTable As New CLS_MAESTRA
-                    ' The same hi string is used for the table-name lookup and for the save.
-                    gMaestraTable.ConnectionString = hi
-                    ' hg is a class field, so each call overwrites it with the latest lookup
+                    ' The same _lookupConnectionString string is used for the table-name lookup and for the save.
+                    gMaestraTable.ConnectionString = _lookupConnectionString
+                    ' _bookTable is a class field, so each call overwrites it with the latest lookup
                     ' result.
-                    hg = gMaestraTable.GetHeaderTableName(Global.p.a(917102267))
+                    _bookTable = gMaestraTable.GetHeaderTableName(Global.p.a(917102267))
                     ' An empty or whitespace table name skips the save, and the method falls
                     ' through to return 0.
-                    If Not String.IsNullOrWhiteSpace(hg) Then
-                        Return UpdateinBook(Global.p.a(917102267), fields, Nothing, gMaestraInfo.ID, hi)
+                    If Not String.IsNullOrWhiteSpace(_bookTable) Then
+                        Return UpdateinBook(Global.p.a(917102267), fields, Nothing, gMaestraInfo.ID, _lookupConnectionString)
                     End If
                 End With
             End If

@@ -12,7 +12,7 @@ Namespace Data
 
         ''' <summary>
         ''' Builds the full field list from the invoice and writes it to the header table of
-        ''' Me.BookName using the connection string in hi. A Nothing invoice or a book with no
+        ''' Me.BookName using the connection string in _lookupConnectionString. A Nothing invoice or a book with no
         ''' header table writes nothing and returns 0, since Nothing converts to 0 for an Integer.
         ''' </summary>
         Public Overridable Function Update(gMaestraInfo As CLS_gMaestraInfo,
@@ -79,16 +79,16 @@ Namespace Data
                 lstFieldValues.Add(New CLS_FieldValues(FieldName.MetodoDePago, fi.MetodoDePago))
                 lstFieldValues.Add(New CLS_FieldValues("LugarExpedicion", fi.LugarExpedicion))
 
-                objMaestra = New CLS_MAESTRA() With {.ConnectionString = Me.hi}
-                ' The table name is looked up again on every call and kept in hg, overwriting the
+                objMaestra = New CLS_MAESTRA() With {.ConnectionString = Me._lookupConnectionString}
+                ' The table name is looked up again on every call and kept in _bookTable, overwriting the
                 ' value left by any earlier Update.
-                hg = objMaestra.GetHeaderTableName(Me.BookName)
-                If String.IsNullOrWhiteSpace(Me.hg) Then
+                _bookTable = objMaestra.GetHeaderTableName(Me.BookName)
+                If String.IsNullOrWhiteSpace(Me._bookTable) Then
                     fi = Nothing
                 Else
                     ' Runs without a transaction. The transactional overload must be used when
                     ' this write has to commit or roll back with other work.
-                    Return UpdateinBook(Me.BookName, lstFieldValues, Nothing, fi.ID, Me.hi)
+                    Return UpdateinBook(Me.BookName, lstFieldValues, Nothing, fi.ID, Me._lookupConnectionString)
                 End If
             Catch exc As Exception
                 ' Callers receive a plain Exception with only the message. The original exception
@@ -153,11 +153,11 @@ Namespace Data
                 ' PolizaGenerada is sent as it stands, so an empty value here clears the
                 ' accounting-entry mark in the same way DesmarcarPoliza does.
                 lstFieldValues.Add(New CLS_FieldValues("PolizaGenerada", fi.PolizaGenerada, ModEnums.FieldType.Texto))
-                Dim objMaestra = New CLS_MAESTRA() With {.ConnectionString = Me.hi}
+                Dim objMaestra = New CLS_MAESTRA() With {.ConnectionString = Me._lookupConnectionString}
                 ' The table lookup goes through the caller's transaction, so it runs on the same
                 ' command as the write that follows.
-                hg = objMaestra.GetHeaderTableName("AdminXML", Transaction)
-                If Not String.IsNullOrWhiteSpace(Me.hg) Then
+                _bookTable = objMaestra.GetHeaderTableName("AdminXML", Transaction)
+                If Not String.IsNullOrWhiteSpace(Me._bookTable) Then
                     Return UpdateinBook("AdminXML", lstFieldValues, Nothing, fi.ID, Transaction)
                 Else
                     fi = Nothing
@@ -179,7 +179,7 @@ Namespace Data
             Dim sRes As String = String.Join(",", Ids.Where(Function(strId) Long.TryParse(strId, lngId)).Select(Function(strId) Long.Parse(strId).ToString()))
             Dim BookName As String = New CLS_MAESTRA().GetHeaderTableName("AdminXML")
             If Not String.IsNullOrEmpty(BookName) Then
-                ' This uses Me.ConnectionString, not the hi field that the Update methods use.
+                ' This uses Me.ConnectionString, not the _lookupConnectionString field that the Update methods use.
                 If Not String.IsNullOrEmpty(sRes) Then
                     SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} Set PolizaGenerada = '' WHERE ID IN ({1})", BookName, sRes), Me.ConnectionString)
                 End If
