@@ -347,8 +347,7 @@ Public Class CLS_AgrupacionesDAL
                     If Not String.IsNullOrWhiteSpace(Me.strHeaderTableName) Then
                         ' The returned id comes from InsertinBook and is not read back from this
                         ' table.
-                        Dim intId = Functions.InsertinBook(Me.BookName, FieldValues, Nothing, Me.ConnectionString)
-                        Return intId
+                        Return Functions.InsertinBook(Me.BookName, FieldValues, Nothing, Me.ConnectionString)
                     End If
 
                 End With
@@ -381,8 +380,7 @@ Public Class CLS_AgrupacionesDAL
                     If Not String.IsNullOrWhiteSpace(Me.strHeaderTableName) Then
                         ' The row is located by .Id, so the entity must carry the identifier that
                         ' GetEntityObjects loaded.
-                        Dim intId = Functions.UpdateinBook(Me.BookName, FieldValues, Nothing, .Id, Me._connectionString)
-                        Return intId
+                        Return Functions.UpdateinBook(Me.BookName, FieldValues, Nothing, .Id, Me._connectionString)
                     End If
 
                 End With

@@ -379,8 +379,7 @@ Namespace Data
                 End With
                 If Not String.IsNullOrEmpty(_TableName) Then
                     ' The scalar result goes through CInt, so a Nothing result becomes 0.
-                    Dim n As Integer = CInt(SqlHelper.ExecuteScalar(String.Format("delete from {0} where Id = {1}; select @@ROWCOUNT", _TableName, Id), ConnectionString, 0))
-                    Return n
+                    Return CInt(SqlHelper.ExecuteScalar(String.Format("delete from {0} where Id = {1}; select @@ROWCOUNT", _TableName, Id), ConnectionString, 0))
                 End If
 
                 ' 0 here means the table could not be resolved and nothing was deleted.

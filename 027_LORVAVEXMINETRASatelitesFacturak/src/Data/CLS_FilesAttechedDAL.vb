@@ -196,8 +196,7 @@ Namespace Data
                 Session.ConnectionString = Me.p_ConnectionString
                 Me.m_TableName = Session.GetHeaderTableName("gFiles_Attached")
                 If Not String.IsNullOrEmpty(Me.m_TableName) Then
-                    Dim ReturnValue As Integer = SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} WHERE Id = {1}; SELECT @@ROWCOUNT", Me.m_TableName, Id), Me.ConnectionString, 0)
-                    Return ReturnValue
+                    Return SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} WHERE Id = {1}; SELECT @@ROWCOUNT", Me.m_TableName, Id), Me.ConnectionString, 0)
                 End If
                 ' This returns 0 when the table name lookup is empty, and no delete runs.
                 Return Nothing

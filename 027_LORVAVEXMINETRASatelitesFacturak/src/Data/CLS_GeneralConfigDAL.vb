@@ -267,8 +267,7 @@ Namespace Data
                         If Not String.IsNullOrWhiteSpace(m_Table) Then
                             ' InsertinBook is given the book name and the field list. Its return
                             ' value is passed straight back as the header id.
-                            Dim HeaderId = Functions.InsertinBook(m_BookName, GeneralConfigInfoValues, Nothing, ConnectionString)
-                            Return HeaderId
+                            Return Functions.InsertinBook(m_BookName, GeneralConfigInfoValues, Nothing, ConnectionString)
                         End If
                     End With
                 End If
@@ -322,8 +321,7 @@ Namespace Data
                         If Not String.IsNullOrWhiteSpace(m_Table) Then
                             ' The row to change is picked by .Id, so an entity whose Id was never
                             ' loaded from a row keeps its default Id.
-                            Dim HeaderId = Functions.UpdateinBook(m_BookName, GeneralConfigInfoValues, Nothing, .Id, Me._ConnectionString)
-                            Return HeaderId
+                            Return Functions.UpdateinBook(m_BookName, GeneralConfigInfoValues, Nothing, .Id, Me._ConnectionString)
                         End If
                     End With
                 End If

@@ -529,8 +529,7 @@ Public Class CLS_ReciboDAL
             _strSql &= String.Format("inner join gMaestraSAT as g on m.ClaveNomina=g.ClaveNomina and m.UUID=g.UUID {0} where year(g.fechaemision)={1} and month(g.fechaemision)= '{2}'", whereCancel, Anio, Replace(Mes, "'", "''"))
 
             CLS_FileAccess.WriteTextFile("RecibosNominasSAT.sql", _strSql)
-            Dim _sqlDt = SqlHelper.ExecuteDatatable(_strSql, ConnectionString, 900)
-            Return _sqlDt
+            Return SqlHelper.ExecuteDatatable(_strSql, ConnectionString, 900)
         Catch ex As Exception
             Throw New Exception(String.Format("No se han podido obtener los recibos de nómina. Detalles: {0}", ex.Message))
         End Try
@@ -557,8 +556,7 @@ Public Class CLS_ReciboDAL
             _strSql &= String.Format("from (", "m.*")
             _strSql &= String.Format("select {0}.*, {1}.UUID_Canc from {0} inner join {1} on {0}.CLaveNomina = {1}.ClaveNomina) as m ", _headerGmaestraSAT, _headerRecibos, "m.*")
             _strSql &= String.Format("inner join gMaestraSAT as g on m.ClaveNomina=g.ClaveNomina and m.UUID=g.UUID {0} where year(g.FechaFinalPago)={1} and month(g.FechaFinalPago)= '{2}'", whereCancel, Anio, Mes)
-            Dim _sqlDt = SqlHelper.ExecuteDatatable(_strSql, ConnectionString, 900)
-            Return _sqlDt
+            Return SqlHelper.ExecuteDatatable(_strSql, ConnectionString, 900)
         Catch ex As Exception
             Throw New Exception(String.Format("No se han podido obtener los recibos de nómina. Detalles: {0}", ex.Message))
         End Try
@@ -592,8 +590,7 @@ Public Class CLS_ReciboDAL
 
             Dim _objCLS_bOOK As New CLS_MAESTRA
             Dim _headerGmaestra = _objCLS_bOOK.GetHeaderTableName("gMaestra")
-            Dim _sqlDt = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where uuid in ({1})", _headerGmaestra, strLista), ConnectionString)
-            Return _sqlDt
+            Return SqlHelper.ExecuteDatatable(String.Format("select * from {0} where uuid in ({1})", _headerGmaestra, strLista), ConnectionString)
         Catch ex As Exception
             ' Callers receive a plain Exception whose message embeds the original message.
             Throw New Exception(String.Format("No se han podido obtener los Datos del Maestro. Detalles: {0}", ex.Message))
@@ -627,8 +624,7 @@ Public Class CLS_ReciboDAL
             Dim _objCLS_bOOK As New CLS_MAESTRA
             _objCLS_bOOK.ConnectionString = ConnectionString
             Dim _headerGmaestra = _objCLS_bOOK.GetHeaderTableName("gMaestra")
-            Dim _sqlDt = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where uuid in ({1})", _headerGmaestra, strLista), ConnectionString)
-            Return _sqlDt
+            Return SqlHelper.ExecuteDatatable(String.Format("select * from {0} where uuid in ({1})", _headerGmaestra, strLista), ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("No se han podido obtener los Datos del Maestro. Detalles: {0}", ex.Message))
         End Try
@@ -658,8 +654,7 @@ Public Class CLS_ReciboDAL
 
             Dim _objCLS_bOOK As New CLS_MAESTRA
             Dim _headerGmaestra = _objCLS_bOOK.GetHeaderTableName("gMaestraSAT")
-            Dim _sqlDt = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where uuid in ({1})", _headerGmaestra, strLista), ConnectionString)
-            Return _sqlDt
+            Return SqlHelper.ExecuteDatatable(String.Format("select * from {0} where uuid in ({1})", _headerGmaestra, strLista), ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("No se han podido obtener los Datos del Maestro. Detalles: {0}", ex.Message))
         End Try

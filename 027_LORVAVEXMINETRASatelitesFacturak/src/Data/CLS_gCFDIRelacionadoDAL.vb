@@ -87,8 +87,7 @@ Namespace Data
                     Fields.Add(New CLS_FieldValues(FieldName.UUID, .UUID, [ModEnums].FieldType.Texto))
                 End With
                 ' The Id is not sent; the integer from InsertinBook is passed back unchanged.
-                Dim idd As Integer = Functions.InsertinBook(BookName, Fields, Nothing, ConnectionString)
-                Return idd
+                Return Functions.InsertinBook(BookName, Fields, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -115,8 +114,7 @@ Namespace Data
             Try
                 Dim ht As String = Me.getHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(ht) Then
-                    Dim result As Integer = SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} WHERE [OperacionId] = {1}; SELECT @@ROWCOUNT", ht, Id), ConnectionString, 0)
-                    Return result
+                    Return SqlHelper.ExecuteScalar(String.Format("DELETE FROM {0} WHERE [OperacionId] = {1}; SELECT @@ROWCOUNT", ht, Id), ConnectionString, 0)
                 End If
             Catch ex As Exception
                 ' Callers receive a plain Exception that carries only the original message.

@@ -301,8 +301,7 @@ Partial Public Class CLS_gComprobanteDAL
 
                 If Not dt Is Nothing Then
                     If dt.Rows.Count > 0 Then
-                        Dim objects As LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo = GetEntityObjects(dt.Rows(0))
-                        Return objects
+                        Return GetEntityObjects(dt.Rows(0))
                     End If
                 End If
             End If

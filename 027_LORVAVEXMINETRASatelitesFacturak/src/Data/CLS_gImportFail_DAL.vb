@@ -58,8 +58,7 @@ Public Class CLS_gImportFail_DAL
             ' the same as when no row matches.
             If oTable IsNot Nothing Then
                 If oTable.Rows.Count > 0 Then
-                    Dim Entity As CLS_gImportFail_Info = GetEntityFromDataRow(oTable.Rows(0))
-                    Return Entity
+                    Return GetEntityFromDataRow(oTable.Rows(0))
                 Else
                     Return Nothing
                 End If

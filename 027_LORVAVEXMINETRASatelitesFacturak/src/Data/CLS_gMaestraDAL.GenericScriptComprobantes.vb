@@ -174,8 +174,7 @@ Partial Public Class CLS_gMaestraDAL
             Dim dtbConceptosRemision As DataTable = SqlHelper.ExecuteDatatable(ScriptInsertMaestra.ToString, ConexionFenreVik)
             If dtbConceptosRemision.Rows.Count >= 1 Then
                 If Not String.IsNullOrEmpty(dtbConceptosRemision(0).Item("ID").ToString) Then
-                    Dim IdInsertacdo As String = dtbConceptosRemision(0).Item("ID").ToString
-                    Return IdInsertacdo
+                    Return dtbConceptosRemision(0).Item("ID").ToString
                 End If
             End If
             Return String.Empty

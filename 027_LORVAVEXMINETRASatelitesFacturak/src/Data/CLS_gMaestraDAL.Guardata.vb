@@ -70,8 +70,7 @@ Partial Public Class CLS_gMaestraDAL
 
     Public Function GetFolioG(ByVal BookName As String, numdoc As Integer) As Integer
         ' max(Fecha) is taken per company, so each company reads the row of its own latest date.
-        Dim FolioExec As Integer = SqlHelper.ExecuteScalar("SELECT Folio_Prox FROM " + BookName + " WHERE IdEmpresas=" + numdoc.ToString() + " AND Fecha in(SELECT max(Fecha) FROM " + BookName + " WHERE IdEmpresas=" + numdoc.ToString() + ")", ConnectionString, 999)
-        Return FolioExec
+        Return SqlHelper.ExecuteScalar("SELECT Folio_Prox FROM " + BookName + " WHERE IdEmpresas=" + numdoc.ToString() + " AND Fecha in(SELECT max(Fecha) FROM " + BookName + " WHERE IdEmpresas=" + numdoc.ToString() + ")", ConnectionString, 999)
     End Function
 
     ''' <summary>

@@ -419,8 +419,7 @@ Partial Public Class CLS_gMaestraDAL
             sqlText.AppendLine("    SELECT 0")
             sqlText.AppendLine("")
             ' The scalar is 1 or 0 and converts to True or False.
-            Dim dr As Boolean = CType(SqlHelper.ExecuteScalar(sqlText.ToString, ConnectionString), Boolean)
-            Return dr
+            Return CType(SqlHelper.ExecuteScalar(sqlText.ToString, ConnectionString), Boolean)
 
         Catch ex As Exception
             ' Callers receive a plain Exception carrying only the message. The original exception
