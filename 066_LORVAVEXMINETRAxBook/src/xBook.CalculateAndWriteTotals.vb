@@ -18,7 +18,7 @@ Partial Public Class xBook
     ''' Returns True only after every figure is written. On any error it shows the message and falls
     ''' through to the default False.
     ''' </summary>
-    Private Shared Function CalculateAndWriteTotals(ByVal QuoteHeader As Object, ByVal by As Object) As Boolean
+    Private Shared Function CalculateAndWriteTotals(ByVal QuoteHeader As Object, ByVal sender As Object) As Boolean
         Try
 
             Dim value As Double = 0 : Dim SalesTaxComputed As Double = 0 : Dim result As Double = 0
@@ -108,7 +108,7 @@ Partial Public Class xBook
             MsgBox(String.Format(StringLookup.GetString(1078705419), ex.Message))
         End Try
     End Function
-    Private Shared Function CanExecute(ByVal Invoice As Object, ByVal by As Object) As Boolean
+    Private Shared Function CanExecute(ByVal Invoice As Object, ByVal sender As Object) As Boolean
         Return True
     End Function
 

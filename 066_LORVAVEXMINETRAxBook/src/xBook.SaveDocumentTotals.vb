@@ -17,7 +17,7 @@ Partial Public Class xBook
     ''' Reads the line's amount fields, derives the discount, tax and subtotal, and writes them
     ''' back. Returns True, or False after an error message.
     ''' </summary>
-    Private Shared Function SaveDocumentTotals(ByVal as1 As Object, ByVal as2 As Object) As Boolean
+    Private Shared Function SaveDocumentTotals(ByVal Book As Object, ByVal sender As Object) As Boolean
         Try
             Dim tas_dscto As Double = 0
             Dim tas_imp As Double = 0
@@ -25,34 +25,34 @@ Partial Public Class xBook
             Dim tneto_iva As Double = 0
             Dim tneto_no_iva As Double = 0
             Dim tineto_no_iva As Double = 0
-            Dim tas_dscto_tipo As String = as1.Detalle_ITEM.GetFieldValue("as_dscto_tipo").ToString.Trim
+            Dim tas_dscto_tipo As String = Book.Detalle_ITEM.GetFieldValue("as_dscto_tipo").ToString.Trim
             Dim ttas_dscto_cantidad As Double = 0
             ' This read has no fallback. An empty or non-numeric value throws, and the outer
             ' handler turns that into a message and False.
-            ttas_dscto_cantidad = CDbl(as1.Detalle_ITEM.GetFieldValue("as_dscto_cantidad").ToString.Trim)
-            Dim tas_imp_t As String = as1.Detalle_ITEM.GetFieldValue("as_imp_t").ToString.Trim
+            ttas_dscto_cantidad = CDbl(Book.Detalle_ITEM.GetFieldValue("as_dscto_cantidad").ToString.Trim)
+            Dim tas_imp_t As String = Book.Detalle_ITEM.GetFieldValue("as_imp_t").ToString.Trim
             ' Each optional field falls back to 0 when it is missing or not numeric.
             Try
-                tas_dscto = CDbl(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699753)).ToString.Trim)
+                tas_dscto = CDbl(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699753)).ToString.Trim)
             Catch
                 tas_dscto = 0
             End Try
 
 
             Try
-                tineto_no_iva = CDbl(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078658510)).ToString.Trim)
+                tineto_no_iva = CDbl(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078658510)).ToString.Trim)
             Catch
                 tineto_no_iva = 0
             End Try
 
             Try
-                tneto_no_iva = CDbl(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078705788)).ToString.Trim)
+                tneto_no_iva = CDbl(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078705788)).ToString.Trim)
             Catch
                 tneto_no_iva = 0
             End Try
 
             Try
-                tas_imp = CDbl(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078705747)).ToString.Trim)
+                tas_imp = CDbl(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078705747)).ToString.Trim)
             Catch
                 tas_imp = 0
             End Try
@@ -82,11 +82,11 @@ Partial Public Class xBook
 
                 ' The flag passed is True for a percentage tax and False for a fixed one. For any
                 ' other type, no call is made and the stored tax is kept.
-                CallByName(as1.Detalle_ITEM, StringLookup.dc(1078657877), CallType.Method, StringLookup.dc(1078705747), True)
+                CallByName(Book.Detalle_ITEM, StringLookup.dc(1078657877), CallType.Method, StringLookup.dc(1078705747), True)
 
 
             ElseIf (tas_imp_t = "VALOR") Then
-                CallByName(as1.Detalle_ITEM, StringLookup.dc(1078657877), CallType.Method, StringLookup.dc(1078705747), False)
+                CallByName(Book.Detalle_ITEM, StringLookup.dc(1078657877), CallType.Method, StringLookup.dc(1078705747), False)
             End If
 
 
@@ -95,25 +95,25 @@ Partial Public Class xBook
             ttas_tas_dscto_importeacumulado = tas_dscto + tas_imp - tneto_iva + tineto_no_iva
 
             ' Values are rounded to 5 decimals and stored as text in the current culture.
-            as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699753), Math.Round(tas_dscto, 5).ToString)
-            as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699669), Math.Round(tneto_iva, 5).ToString)
-            as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078705747), Math.Round(tas_imp, 5).ToString)
-            as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699711), Math.Round(ttas_tas_dscto_importeacumulado, 5).ToString)
+            Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699753), Math.Round(tas_dscto, 5).ToString)
+            Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699669), Math.Round(tneto_iva, 5).ToString)
+            Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078705747), Math.Round(tas_imp, 5).ToString)
+            Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699711), Math.Round(ttas_tas_dscto_importeacumulado, 5).ToString)
 
 
             ' This reads back the rounded, stored subtotal, so the next result matches what is
             ' saved.
-            Dim rSubtotal As Double = CDbl(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699711)))
+            Dim rSubtotal As Double = CDbl(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699711)))
             ' An empty deduction counts as 0, but non-numeric text throws.
-            Dim rDeduccion1 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699690)))), 0, as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699690))))
-            Dim rDeduccion2 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699615)))), 0, as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699615))))
-            Dim rDeduccion3 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699600)))), 0, as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699600))))
-            Dim rDeduccion4 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699587)))), 0, as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699587))))
-            Dim rDeduccion5 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699630)))), 0, as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699630))))
+            Dim rDeduccion1 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699690)))), 0, Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699690))))
+            Dim rDeduccion2 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699615)))), 0, Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699615))))
+            Dim rDeduccion3 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699600)))), 0, Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699600))))
+            Dim rDeduccion4 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699587)))), 0, Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699587))))
+            Dim rDeduccion5 As Double = CDbl(IIf(String.IsNullOrEmpty(CStr(Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699630)))), 0, Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078699630))))
             ' For example, a subtotal of 208.8 with a single deduction of 8.8 gives 200. This
             ' result is stored without rounding.
             Dim rIva As Double = rSubtotal - rDeduccion1 - rDeduccion2 - rDeduccion3 - rDeduccion4 - rDeduccion5
-            as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699549), rIva.ToString)
+            Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078699549), rIva.ToString)
 
 
             Return (True)
@@ -123,11 +123,11 @@ Partial Public Class xBook
         End Try
     End Function
 
-    Private Shared Function FillDocumentHeader(ByVal as1 As Object, ByVal as2 As Object) As Boolean
+    Private Shared Function FillDocumentHeader(ByVal Book As Object, ByVal sender As Object) As Boolean
         Try
 
 
-            Dim documentName As String = as1.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078708795)).ToString.Trim
+            Dim documentName As String = Book.Detalle_ITEM.GetFieldValue(StringLookup.dc(1078708795)).ToString.Trim
 
             ' An empty name skips the lookup and still succeeds.
             If (documentName <> String.Empty) Then
@@ -143,11 +143,11 @@ Partial Public Class xBook
                 Dim clsHead As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(StringLookup.dc(1078712346), String.Format(StringLookup.dc(1078712321), documentName.Replace("'", "''"), current_folio.ToString))
                 If (clsHead.HeaderTable IsNot Nothing AndAlso clsHead.HeaderTable.Rows.Count > 0) Then
 
-                    as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078698062), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078698062)))
-                    as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078705852), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078705852)))
-                    as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078713297), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078713297)))
-                    as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078658280), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078658280)))
-                    as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078705788), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078705788)))
+                    Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078698062), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078698062)))
+                    Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078705852), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078705852)))
+                    Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078713297), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078713297)))
+                    Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078658280), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078658280)))
+                    Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078705788), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078705788)))
 
                     Return (True)
 
@@ -167,12 +167,12 @@ Partial Public Class xBook
         End Try
     End Function
 
-    Private Shared Function EnsureDocumentFields(ByVal as1 As Object, ByVal as2 As Object) As Boolean
+    Private Shared Function EnsureDocumentFields(ByVal Book As Object, ByVal sender As Object) As Boolean
         Try
 
 
-            Dim partidaName As String = as1.Detalle_ITEM.GetFieldValue("as_part").ToString.Trim
-            Dim partidaName1 As String = as1.Detalle_ITEM.GetFieldValue("as_part1").ToString.Trim()
+            Dim partidaName As String = Book.Detalle_ITEM.GetFieldValue("as_part").ToString.Trim
+            Dim partidaName1 As String = Book.Detalle_ITEM.GetFieldValue("as_part1").ToString.Trim()
 
             If (partidaName <> String.Empty) Then
 
@@ -187,8 +187,8 @@ Partial Public Class xBook
                     ' Values already entered are kept. The fields are filled only when as_part1 is
                     ' empty.
                     If (partidaName1.Trim() = String.Empty) Then
-                        as1.Detalle_ITEM.SetFieldValue("as_part1", clsHead.HeaderTable.Rows(0).Item("as_part1"))
-                        as1.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078713116), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078713116)))
+                        Book.Detalle_ITEM.SetFieldValue("as_part1", clsHead.HeaderTable.Rows(0).Item("as_part1"))
+                        Book.Detalle_ITEM.SetFieldValue(StringLookup.dc(1078713116), clsHead.HeaderTable.Rows(0).Item(StringLookup.dc(1078713116)))
                     End If
 
                     Return (True)
@@ -213,7 +213,7 @@ Partial Public Class xBook
     ''' <summary>
     ''' Parameters are unused, and the result is always True.
     ''' </summary>
-    Private Shared Function AlwaysAccept(ByVal as1 As Object, ByVal as2 As Object) As Boolean
+    Private Shared Function AlwaysAccept(ByVal Book As Object, ByVal sender As Object) As Boolean
         Return (True)
     End Function
 
