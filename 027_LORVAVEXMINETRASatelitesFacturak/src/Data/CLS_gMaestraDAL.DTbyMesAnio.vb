@@ -176,7 +176,7 @@ Namespace Data
                         End If
                     End If
 
-                    Dim f2 As String = String.Format("{0} {1}", filtroFolio, filtroSerie)
+                    Dim filtroFolioSerie As String = String.Format("{0} {1}", filtroFolio, filtroSerie)
 
                     fields.AppendLine(String.Format("select {0}, {1}, {2}, {3},", FieldName.ID, FieldName.AgrupacionId,
                                                        FieldName.Año, FieldName.Cancelado))
@@ -195,8 +195,8 @@ Namespace Data
                     fields.AppendLine(String.Format("{0},", FieldName.FormaDePago))
                     fields.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
                     fields.AppendLine(String.Format("from {0} where {3}='{1}' and {4}={2}", _bookTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
-                    '1. FieldName.Origen, 2. Origen 3. f2
-                    fields.AppendLine(String.Format("and {0} in ({1}) {2}", FieldName.Origen, Origen, f2))
+                    '1. FieldName.Origen, 2. Origen 3. filtroFolioSerie
+                    fields.AppendLine(String.Format("and {0} in ({1}) {2}", FieldName.Origen, Origen, filtroFolioSerie))
 
                     fields.AppendLine(String.Format("and {0}<>''", FieldName.TipoComprobante))
 
@@ -243,7 +243,7 @@ Namespace Data
                         End If
                     End If
 
-                    Dim f2 As String = String.Format("{0} {1}", filtroFolio, filtroSerie)
+                    Dim filtroFolioSerie As String = String.Format("{0} {1}", filtroFolio, filtroSerie)
 
                     fields.AppendLine(String.Format("{0}, {1}, {2}, {3}", FieldName.ID, FieldName.AgrupacionId,
                                                        FieldName.Año, FieldName.Cancelado))
@@ -263,8 +263,8 @@ Namespace Data
                     fields.AppendLine(String.Format("{0}", FieldName.MetodoDePago))
                     fields.AppendLine(String.Format(""))
                     fields.AppendLine(String.Format("from {0} where mes='{1}' and año={2}", _bookTable, If(Mes, String.Empty).Replace("'", "''"), Anio, FieldName.Mes, FieldName.Año))
-                    '1. FieldName.Origen, 2. Origen 3. f2
-                    fields.AppendLine(String.Format("and {0} in ({1}) {2}", FieldName.Origen, Origen, f2))
+                    '1. FieldName.Origen, 2. Origen 3. filtroFolioSerie
+                    fields.AppendLine(String.Format("and {0} in ({1}) {2}", FieldName.Origen, Origen, filtroFolioSerie))
 
                     fields.AppendLine(String.Format("{0}", FieldName.TipoComprobante))
 
