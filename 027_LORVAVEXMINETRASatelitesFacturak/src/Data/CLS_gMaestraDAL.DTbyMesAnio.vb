@@ -163,7 +163,7 @@ Namespace Data
 
                     Dim filtroSerie As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
                     Dim filtroFolio As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
-                    Dim iniciales As String = If(CStr(gUsuario.Iniciales), String.Empty).Replace("'", "''")
+                    Dim iniciales As String = If(gUsuario.Iniciales, String.Empty).Replace("'", "''")
 
                     If CInt(SqlHelper.ExecuteScalar(String.Format("SELECT COUNT(*) FROM USUARIOS INNER JOIN GRUPOS ON USUARIOS.IDGRUPO=GRUPOS.ID WHERE ISNULL(GRUPOS.ESADMIN,0)<>1 AND USUARIOS.INICIALES='{0}'", iniciales), CONFIG.SystemConnectionString)) > 0 Then
                         filtroSerie = filtroSerie & String.Format("AND {0}=(SELECT SERIEPUNTOVENTA FROM USUARIOS WHERE USUARIOS.INICIALES='{1}')", FieldName.Serie, iniciales)
@@ -230,7 +230,7 @@ Namespace Data
 
                     Dim filtroSerie As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
                     Dim filtroFolio As String = String.Format("and {0}<>'Recibos de Nómina'", FieldName.Origen)
-                    Dim iniciales As String = If(CStr(gUsuario.Iniciales), String.Empty).Replace("'", "''")
+                    Dim iniciales As String = If(gUsuario.Iniciales, String.Empty).Replace("'", "''")
 
                     If CInt(SqlHelper.ExecuteScalar(String.Format("SELECT COUNT(*) FROM USUARIOS INNER JOIN GRUPOS ON USUARIOS.IDGRUPO=GRUPOS.ID WHERE ISNULL(GRUPOS.ESADMIN,0)<>1 AND USUARIOS.INICIALES='{0}'", iniciales), CONFIG.SystemConnectionString)) > 0 Then
                         filtroSerie = filtroSerie & String.Format("AND {0}=(SELECT SERIEPUNTOVENTA FROM USUARIOS WHERE USUARIOS.INICIALES='{1}')", FieldName.Serie, iniciales)
