@@ -35,8 +35,8 @@ Partial Public Class xBook
                             ' itself.
                             If Not filax.Index = dgvEst.CurrentRow.Index Then
                                 If Not IsDBNull(filax.Cells("Codigo").Value) Then
-                                    If filax.Cells("Codigo").Value = CStr(codigo) Then
-                                        MsgBox(String.Format("EXISTE OTRO ITEM CUYO CODIGO ES: {0}, POR FAVOR VERIFIQUE...", CStr(codigo)))
+                                    If filax.Cells("Codigo").Value = codigo Then
+                                        MsgBox(String.Format("EXISTE OTRO ITEM CUYO CODIGO ES: {0}, POR FAVOR VERIFIQUE...", codigo))
                                         ' The code is cleared so the user has to enter a different
                                         ' one.
                                         dgvEst.CurrentRow.Cells("Codigo").Value = String.Empty
@@ -128,8 +128,8 @@ Partial Public Class xBook
                         For Each filax As DataGridViewRow In dgvEst.Rows
                             If Not filax.Index = dgvEst.CurrentRow.Index Then
                                 If Not IsDBNull(filax.Cells("Codigo").Value) Then
-                                    If filax.Cells("Codigo").Value = CStr(codigo) Then
-                                        MsgBox(String.Format("EXISTE OTRO ITEM CUYO CODIGO ES: {0}, POR FAVOR VERIFIQUE...", CStr(codigo)))
+                                    If filax.Cells("Codigo").Value = codigo Then
+                                        MsgBox(String.Format("EXISTE OTRO ITEM CUYO CODIGO ES: {0}, POR FAVOR VERIFIQUE...", codigo))
                                         dgvEst.CurrentRow.Cells("Codigo").Value = String.Empty
                                         Return False
                                     End If
