@@ -55,9 +55,9 @@ namespace AuditaNET.Forms
               if (this.CurrentSettings.m_gMaestraBAL.CancelOnSatellite(selectedRow, this.CurrentSettings.FieldsMaestra))
               {
                 if (this.CurrentSatellite == SatelliteType.AuditaNET)
-                  CLS_BitacoraBAL.PushBitacora("Canceladas", string.Format("{0}{1}.xml", (object) selectedRow.Serie, (object) selectedRow.Folio), "", 0, "Cancelada OK", selectedRow.Origen, "");
+                  CLS_BitacoraBAL.PushBitacora("Canceladas", string.Format("{0}{1}.xml", selectedRow.Serie, selectedRow.Folio), "", 0, "Cancelada OK", selectedRow.Origen, "");
                 else
-                  CLS_BitacoraBAL.PushBitacora("Canceladas", string.Format("{0}{1}.xml", (object) selectedRow.Serie, (object) selectedRow.Folio), "", 0, "Cancelada OK", selectedRow.Origen, "");
+                  CLS_BitacoraBAL.PushBitacora("Canceladas", string.Format("{0}{1}.xml", selectedRow.Serie, selectedRow.Folio), "", 0, "Cancelada OK", selectedRow.Origen, "");
               }
             }
           }
@@ -70,7 +70,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num2 = (int) MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Infromación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Infromación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -87,9 +87,8 @@ namespace AuditaNET.Forms
     private void Relations_CollectionChanged(object sender, EventArgs e)
     {
       DataRelation element = (DataRelation) ((CollectionChangeEventArgs) e).Element;
-      DataRelation dataRelation = element;
-      dataRelation.ChildTable.TableName = dataRelation.ChildTable.TableName + (object) this.DataSetCounter;
-      element.RelationName = element.RelationName + (object) this.DataSetCounter;
+      element.ChildTable.TableName = element.ChildTable.TableName + this.DataSetCounter;
+      element.RelationName = element.RelationName + this.DataSetCounter;
       ++this.DataSetCounter;
     }
 
@@ -100,9 +99,9 @@ namespace AuditaNET.Forms
       this.bEnableEvents = false;
       try
       {
-        int num1 = 0;
-        int num2 = 0;
-        int num3 = 0;
+        int canceladosSAT = 0;
+        int canceladosSistema = 0;
+        int noEncontradosSAT = 0;
         // With nothing checked, the message is shown from the catch. finally still clears the
         // selection and runs a search.
         if (TempGridCheckMarkSelection.SelectedCount == 0)
@@ -114,15 +113,15 @@ namespace AuditaNET.Forms
           // repaint between the blocking status queries.
           if (!splashScreenManager1.IsSplashFormVisible)
             splashScreenManager1.ShowWaitForm();
-          splashScreenManager1.SetWaitFormDescription(string.Format("Validando {0} de {1}", (object)(index + 1).ToString(), (object)TempGridCheckMarkSelection.SelectedCount.ToString()));
+          splashScreenManager1.SetWaitFormDescription(string.Format("Validando {0} de {1}", (index + 1).ToString(), TempGridCheckMarkSelection.SelectedCount.ToString()));
           Application.DoEvents();
           CLS_gMaestraInfo selectedRow = this.TempGridCheckMarkSelection.GetSelectedRow(index) as CLS_gMaestraInfo;
           if (selectedRow != null)
           {
-            // num2 counts rows already marked cancelled in the system before this check, whatever
+            // canceladosSistema counts rows already marked cancelled in the system before this check, whatever
             // the SAT answers.
             if (selectedRow.Cancelado)
-              ++num2;
+              ++canceladosSistema;
             selectedRow.XML = this.CurrentSettings.m_gMaestraBAL.GetXML(selectedRow.ID);
             if (!string.IsNullOrEmpty(selectedRow.XML))
             {
@@ -140,12 +139,12 @@ namespace AuditaNET.Forms
                 XmlNode xmlNode1 = node.ParentNode;
                 XmlDocument ownerDocument = xmlNode1.OwnerDocument;
                 xmlNode1.RemoveChild(node);
-                XmlTextWriter xmlTextWriter = new XmlTextWriter((TextWriter) new StringWriter());
-                ownerDocument.WriteTo((XmlWriter) xmlTextWriter);
-                xmlReader = (XmlReader) new XmlNodeReader(xmlNode1);
+                XmlTextWriter xmlTextWriter = new XmlTextWriter(new StringWriter());
+                ownerDocument.WriteTo(xmlTextWriter);
+                xmlReader = new XmlNodeReader(xmlNode1);
               }
               else
-                xmlReader = (XmlReader) new XmlNodeReader((XmlNode) xmlDocument);
+                xmlReader = new XmlNodeReader(xmlDocument);
               // The counter restarts for every document. The handler is attached before ReadXml so
               // that every relation the read adds is renamed.
               DataSetCounter = 0;
@@ -160,12 +159,12 @@ namespace AuditaNET.Forms
               // Any answer other than "VIGENTE" or "CANCELADO" counts as not found. Such rows are
               // left unchanged.
               if (str != "VIGENTE" && str != "CANCELADO")
-                ++num3;
+                ++noEncontradosSAT;
               if (str == "VIGENTE" || str == "CANCELADO")
               {
                 flag = str == "VIGENTE";
                 if (!flag)
-                  ++num1;
+                  ++canceladosSAT;
                 // The row is saved only when its local cancelled state disagrees with the SAT
                 // status. Matching rows cause no write.
                 if (!selectedRow.Cancelado != flag)
@@ -174,7 +173,7 @@ namespace AuditaNET.Forms
                   selectedRow.Informacion = flag ? "Documento Válido" : "Cancelado";
                   if (this.CurrentSettings.m_gMaestraBAL.CancelOnSatellite(selectedRow, this.CurrentSettings.FieldsMaestra))
                   {
-                    splashScreenManager1.SetWaitFormDescription(string.Format("Guardando Estatus de Factura {0} de {1}", (object)(index + 1).ToString(), (object)TempGridCheckMarkSelection.SelectedCount.ToString()));
+                    splashScreenManager1.SetWaitFormDescription(string.Format("Guardando Estatus de Factura {0} de {1}", (index + 1).ToString(), TempGridCheckMarkSelection.SelectedCount.ToString()));
                     Application.DoEvents();
                   }
                 }
@@ -183,24 +182,24 @@ namespace AuditaNET.Forms
           }
           else
           {
-            splashScreenManager1.SetWaitFormDescription(string.Format("No se encontró Factura {0} de {1}", (object)(index + 1).ToString(), (object)TempGridCheckMarkSelection.SelectedCount.ToString()));
+            splashScreenManager1.SetWaitFormDescription(string.Format("No se encontró Factura {0} de {1}", (index + 1).ToString(), TempGridCheckMarkSelection.SelectedCount.ToString()));
             Application.DoEvents();
           }
         }
         if (splashScreenManager1.IsSplashFormVisible)
           splashScreenManager1.CloseWaitForm();
-        string str1 = string.Format("El proceso de validación ha finalizado, se encontraron: {0}", (object)Environment.NewLine);
-        str1 = string.Format("{0}{1} comprobantes cancelados en SAT.{2}", (object)str1, (object)num1, (object)Environment.NewLine);
-        str1 = string.Format("{0}{1} comprobantes cancelados en el Sistema.{2}", (object)str1, (object)num2, (object)Environment.NewLine);
-        str1 = string.Format("{0}{1} comprobantes NO encontrados en el SAT.{2}{2}", (object)str1, (object)num3, (object)Environment.NewLine);
-        str1 = string.Format("{0}Los comprobantes han sido actualizados en base a la información del SAT, de la siguiente manera: {1}", (object)str1, (object)Environment.NewLine);
-        str1 = string.Format("{0}{1} comprobantes cancelados en SAT.{2}", (object)str1, (object)num1, (object)Environment.NewLine);
-        str1 = string.Format("{0}{1} comprobantes cancelados en el Sistema.{2}", (object)str1, (object)num1, (object)Environment.NewLine);
-        int num4 = (int) MessageBox.Show(str1, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        string mensaje = string.Format("El proceso de validación ha finalizado, se encontraron: {0}", Environment.NewLine);
+        mensaje = string.Format("{0}{1} comprobantes cancelados en SAT.{2}", mensaje, canceladosSAT, Environment.NewLine);
+        mensaje = string.Format("{0}{1} comprobantes cancelados en el Sistema.{2}", mensaje, canceladosSistema, Environment.NewLine);
+        mensaje = string.Format("{0}{1} comprobantes NO encontrados en el SAT.{2}{2}", mensaje, noEncontradosSAT, Environment.NewLine);
+        mensaje = string.Format("{0}Los comprobantes han sido actualizados en base a la información del SAT, de la siguiente manera: {1}", mensaje, Environment.NewLine);
+        mensaje = string.Format("{0}{1} comprobantes cancelados en SAT.{2}", mensaje, canceladosSAT, Environment.NewLine);
+        mensaje = string.Format("{0}{1} comprobantes cancelados en el Sistema.{2}", mensaje, canceladosSAT, Environment.NewLine);
+        MessageBox.Show(mensaje, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       catch (Exception ex)
       {
-        int num5 = (int) MessageBox.Show(ex.Message, "Informacion ", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message, "Informacion ", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -243,7 +242,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(string.Format("DesmarcarPolizaBarButtonItem_ItemClick: {0}", (object) ex.Message));
+        MessageBox.Show(string.Format("DesmarcarPolizaBarButtonItem_ItemClick: {0}", ex.Message));
       }
       finally
       {
@@ -268,7 +267,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(string.Format("VerGruposBarButtonItem_ItemClick: {0}", (object) ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+        MessageBox.Show(string.Format("VerGruposBarButtonItem_ItemClick: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
       }
       finally
       {
@@ -309,7 +308,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -352,7 +351,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(ex.Message + ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message + ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -376,7 +375,7 @@ namespace AuditaNET.Forms
           // message, and finally still re-enables events.
           if (this.TempGridCheckMarkSelection.SelectedCount > 1)
           {
-            int num1 = (int) MessageBox.Show("Solo se puede seleccionar un XML, favor de verificar.", "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+            MessageBox.Show("Solo se puede seleccionar un XML, favor de verificar.", "", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             return;
           }
           // Values are handed to the calling system only when a session ID above zero exists. They
@@ -405,7 +404,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Infromación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Infromación", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -441,7 +440,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -481,7 +480,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -522,14 +521,14 @@ namespace AuditaNET.Forms
             if (string.IsNullOrEmpty(empty))
               empty = selectedRow.ID.ToString();
             else
-              empty = empty + "," + (object) selectedRow.ID;
+              empty = empty + "," + selectedRow.ID;
             CLS_gComprobanteInfo entityObject = this.CurrentSettings.ComprobanteBAL.GetEntityObject(selectedRow.ID);
             // A QR code is built only for rows whose invoice entity is found. Rows without one
             // still have their ID in the report parameter.
             if (entityObject != null)
               clsQrCodeBal.BuildAndInsertQRCode(num, selectedRow.ID, selectedRow.Total, selectedRow.TipoDeCambio, selectedRow.VersionCFDI, entityObject.SelloCFD, selectedRow.RFCEmisor, selectedRow.RFCReceptor, selectedRow.uuid, 2);
           }
-          arrayList.Add((object) empty);
+          arrayList.Add(empty);
           string username = CONFIG.Username;
           string password = CONFIG.Password;
           string connection = CONFIG.SystemConnectionString;
@@ -553,7 +552,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
@@ -634,7 +633,7 @@ namespace AuditaNET.Forms
             fileAttachInfo.ProgramSec = "GuardataPDF";
             // The attachment is named from Serie and Folio, so Serie "B" with Folio 7 gives
             // "B7.pdf".
-            fileAttachInfo.FileName = string.Format("{0}{1}.pdf", (object) selectedRow.Serie, (object) selectedRow.Folio);
+            fileAttachInfo.FileName = string.Format("{0}{1}.pdf", selectedRow.Serie, selectedRow.Folio);
             fileAttachInfo.FileData = File.ReadAllBytes(openFileDialog.FileName);
             fileAttachInfo.ContentType = "PDF";
             // The new attachment ID is saved on the row. Later views then find the PDF through
@@ -648,7 +647,7 @@ namespace AuditaNET.Forms
       }
       catch (Exception ex)
       {
-        int num = (int) MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+        MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
       }
       finally
       {
