@@ -324,7 +324,7 @@ namespace AuditaNET.Forms
                         // QR rows are written and later removed under a type that depends on the
                         // satellite: 99 for AuditaNET, 98 otherwise. The same value must reach
                         // both BuildAndInsertQRCode and DeleteQRCode.
-                        int num1 = (this.CurrentSatellite == SatelliteType.AuditaNET) ? 99 : 98;
+                        int bookId = (this.CurrentSatellite == SatelliteType.AuditaNET) ? 99 : 98;
                         // Builds a comma-separated id list, e.g. ids 5, 8 and 13 give "5,8,13". A
                         // QR code is inserted only for rows whose invoice entity is found.
                         for (int j = 0; j < this.TempGridCheckMarkSelection.SelectedCount; j++)
@@ -341,7 +341,7 @@ namespace AuditaNET.Forms
                             CLS_gComprobanteInfo entityObject = this.CurrentSettings.ComprobanteBAL.GetEntityObject(gMaestraInfo.ID);
                             if (entityObject != null)
                             {
-                                cls_codebal.BuildAndInsertQRCode(num1, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, entityObject.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
+                                cls_codebal.BuildAndInsertQRCode(bookId, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, entityObject.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
                             }
                         }
                         // The whole id list goes to the report as a single parameter value.
@@ -357,7 +357,7 @@ namespace AuditaNET.Forms
                         {
                             // The QR rows are removed only after the report has run, because the
                             // report reads them. They are removed even if PerformReport throws.
-                            cls_codebal.DeleteQRCode(num1, str);
+                            cls_codebal.DeleteQRCode(bookId, str);
                         }
                         this.TempGridCheckMarkSelection.ClearSelection();
                     }
