@@ -71,7 +71,7 @@ namespace AuditaNET.Forms.Articulo69
                 }
                 catch (Exception ex)
                 {
-                    CLS_EventLog.AppendToLogFile(string.Format("Error: {0}", (object)ex.ToString()));
+                    CLS_EventLog.AppendToLogFile(string.Format("Error: {0}", ex.ToString()));
                     lastError = ex.Message;
                     timesToRetry--;
                     Thread.Sleep(5000);
@@ -113,36 +113,36 @@ namespace AuditaNET.Forms.Articulo69
             {
                 if (response != null && response.IsArticulo69)
                 {
-                    CLS_EventLog.AppendToLogFile(string.Format("RFC: {0}", (object)response.RFC));
+                    CLS_EventLog.AppendToLogFile(string.Format("RFC: {0}", response.RFC));
                     resultado++;
                     this.Total_Encontrado = resultado;
 
                     existe = BAL.ValidarRFC(response.RFC, response.Tipo);
                     DataTable dtEstatusRFC = BAL.ValidarEstatusRFC(response.RFC);
                     row = dtBOLETINADOS.NewRow();
-                    row["ID"] = (object)existe;
+                    row["ID"] = existe;
                     row["RFC"] = response.RFC;
                     
                     
                     row["RazonSocial"] = response.RazonSocial;
-                    row["Tipo"] = (object)response.Tipo;
+                    row["Tipo"] = response.Tipo;
                     row["Message"] = response.Message;
                     row["Persona"] = response.Persona;
                     // Dates at or before the year 2000 are treated as unset and leave the column
                     // empty, so a default DateTime from the service never reaches the table.
                     if (response.FechaInicial.Year > 2000)
-                        row["FechaInicial"] = (object)ValidarFecha2(ValidarFecha(response.FechaInicial.ToString())).ToString("yyyy-MM-dd H:mm:ss");
+                        row["FechaInicial"] = ValidarFecha2(ValidarFecha(response.FechaInicial.ToString())).ToString("yyyy-MM-dd H:mm:ss");
                     if (response.FechaPublicacion.Year > 2000)
-                        row["FechaPublicacion"] = (object)ValidarFecha2(ValidarFecha(response.FechaPublicacion.ToString())).ToString("yyyy-MM-dd H:mm:ss");
+                        row["FechaPublicacion"] = ValidarFecha2(ValidarFecha(response.FechaPublicacion.ToString())).ToString("yyyy-MM-dd H:mm:ss");
                     // The string dates are checked through ValidarFecha2 before being normalised,
                     // so an empty or early value leaves the column empty instead of storing a
                     // placeholder.
                     if (!string.IsNullOrEmpty(response.Fha_Cambio_SAT) && ValidarFecha2(response.Fha_Cambio_SAT).Year > 2000)
-                        row["FechaListaSAT"] = (object)ValidarFecha2(ValidarFecha(response.Fha_Cambio_SAT.ToString())).ToString("yyyy-MM-dd H:mm:ss");
+                        row["FechaListaSAT"] = ValidarFecha2(ValidarFecha(response.Fha_Cambio_SAT.ToString())).ToString("yyyy-MM-dd H:mm:ss");
                     if (!string.IsNullOrEmpty(response.Fha_Cambio_Doc) && ValidarFecha2(response.Fha_Cambio_Doc).Year > 2000)
-                        row["FechaActualizacionLista"] = (object)ValidarFecha2(ValidarFecha(response.Fha_Cambio_Doc.ToString())).ToString("yyyy-MM-dd H:mm:ss");
+                        row["FechaActualizacionLista"] = ValidarFecha2(ValidarFecha(response.Fha_Cambio_Doc.ToString())).ToString("yyyy-MM-dd H:mm:ss");
 
-                    row["IsArticulo69"] = (object)response.IsArticulo69;
+                    row["IsArticulo69"] = response.IsArticulo69;
                     row["EstatusInvestigacion"] = dtEstatusRFC == null || dtEstatusRFC.Rows.Count <= 0 ? (object)"" : (object)dtEstatusRFC.Rows[0]["EstatusInvestigacion"].ToString();
 
                     // The origin comes from the caller's table; if the RFC is not found there,
@@ -158,7 +158,7 @@ namespace AuditaNET.Forms.Articulo69
                     }
                     catch (Exception ex)
                     {
-                        CLS_EventLog.AppendToLogFile(string.Format("Error: {0}", (object)ex.ToString()));
+                        CLS_EventLog.AppendToLogFile(string.Format("Error: {0}", ex.ToString()));
 
                         row["Origen"] = "";
                     }
@@ -216,7 +216,7 @@ namespace AuditaNET.Forms.Articulo69
                 DataRow[] dr, drFac;
                 // Selects the rows whose check box column is set; the formatted filter reads
                 // "Marcar = True".
-                string consulta = string.Format("Marcar = {0}", (object)true);
+                string consulta = string.Format("Marcar = {0}", true);
                 string Mensaje = string.Empty;
                 dr = dtRFCsInternos.Select(consulta);
                 drFac = dtFACTURAS.Select(consulta);
@@ -442,24 +442,24 @@ namespace AuditaNET.Forms.Articulo69
             // the 69-B list.
             if (this.CurrentArticle == ArticleType.Articulo69)
             {
-                foreach (string text in camposArticulos69)
+                foreach (string campo69 in camposArticulos69)
                 {
                     this.CallBack.FireEvent(new CLS_BackgroundResponseInfo
                     {
                         StepCustom = "CARGACAMPOSARTICULO69AND69B",
-                        StrValue = text,
+                        StrValue = campo69,
                         IntValue = iStep
                     });
                     iStep++;
                 }
                 return;
             }
-            foreach (string text2 in camposArticulos69B)
+            foreach (string campo69B in camposArticulos69B)
             {
                 this.CallBack.FireEvent(new CLS_BackgroundResponseInfo
                 {
                     StepCustom = "CARGACAMPOSARTICULO69AND69B",
-                    StrValue = text2,
+                    StrValue = campo69B,
                     IntValue = iStep
                 });
                 iStep++;
@@ -542,10 +542,10 @@ namespace AuditaNET.Forms.Articulo69
                             existe = BAL.ValidarRFC(response.RFC, response.Tipo, response.FechaInicial);
                             DataTable dtEstatusRFC = BAL.ValidarEstatusRFC(response.RFC);
                             row = dtBOLETINADOS.NewRow();
-                            row["ID"] = (object)existe;
+                            row["ID"] = existe;
                             row["RFC"] = response.RFC;
                             row["RazonSocial"] = response.RazonSocial;
-                            row["Tipo"] = (object)response.Tipo;
+                            row["Tipo"] = response.Tipo;
                             row["Message"] = response.Message;
                             row["Persona"] = response.Persona;
                             if (response.FechaInicial.Year > 2000)
@@ -626,7 +626,7 @@ namespace AuditaNET.Forms.Articulo69
                     // The log records the number of RFCs processed and hits found, with the
                     // message set before it is replaced by the summary.
                     GuardarBitacoraVerificacion(iContador, chkResultado, Lista_RFCs, this.MensajeVerificacion, "Verificacion");
-                    this.MensajeVerificacion = string.Format("RFC Verificados: {0}{1} Encontrados {2}", (object)dt.Rows.Count, (object)Environment.NewLine, (object)chkResultado);
+                    this.MensajeVerificacion = string.Format("RFC Verificados: {0}{1} Encontrados {2}", dt.Rows.Count, Environment.NewLine, chkResultado);
                     this.bbtnConsultar.Enabled = true;
                     this.VerificacionFinalizada = true;
 
