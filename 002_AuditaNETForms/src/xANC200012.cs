@@ -417,7 +417,7 @@ namespace AuditaNET.Forms {
                                 if (ResultadosSAT.Rows.Count > 0) {
                                     if (this.splashScreenManager1.IsSplashFormVisible) {
                                         this.splashScreenManager1.SetWaitFormCaption("Buscando");
-                                        this.splashScreenManager1.SetWaitFormDescription(string.Format("{0} Comprobantes encontrados...", (object)ResultadosSAT.Rows.Count));
+                                        this.splashScreenManager1.SetWaitFormDescription(string.Format("{0} Comprobantes encontrados...", ResultadosSAT.Rows.Count));
                                     }
 
                                     //agregar al grid de la forma
@@ -433,7 +433,7 @@ namespace AuditaNET.Forms {
                                         }
                                     }
 
-                                    SetProgramMessage(string.Format("{0} Comprobantes encontrados...", (object)ResultadosSAT.Rows.Count));
+                                    SetProgramMessage(string.Format("{0} Comprobantes encontrados...", ResultadosSAT.Rows.Count));
 
                                     // Progress is tracked by the last UUID in the accumulated
                                     // results. If a pass ends with the same UUID as the one
@@ -600,7 +600,7 @@ namespace AuditaNET.Forms {
                                 if (ResultadosSAT.Rows.Count > 0) {
                                     if (this.splashScreenManager1.IsSplashFormVisible) {
                                         this.splashScreenManager1.SetWaitFormCaption("Buscando");
-                                        this.splashScreenManager1.SetWaitFormDescription(string.Format("{0} Comprobantes encontrados...", (object)ResultadosSAT.Rows.Count));
+                                        this.splashScreenManager1.SetWaitFormDescription(string.Format("{0} Comprobantes encontrados...", ResultadosSAT.Rows.Count));
                                     }
 
                                     //agregar al grid de la forma
@@ -615,7 +615,7 @@ namespace AuditaNET.Forms {
                                         }
                                     }
 
-                                    SetProgramMessage(string.Format("{0} Comprobantes encontrados...", (object)ResultadosSAT.Rows.Count));
+                                    SetProgramMessage(string.Format("{0} Comprobantes encontrados...", ResultadosSAT.Rows.Count));
 
                                     // The same stop rule applies here: an unchanged last UUID ends
                                     // the day.
@@ -650,7 +650,7 @@ namespace AuditaNET.Forms {
                 }
             }
             catch (Exception e) {
-                throw new Exception(string.Format("GetComprobantesRecibidos: {0}", (object)e.Message));
+                throw new Exception(string.Format("GetComprobantesRecibidos: {0}", e.Message));
             }
         }
 
@@ -816,7 +816,7 @@ namespace AuditaNET.Forms {
                         row = TablaResultados.Select(String.Format("UUID = '{0}'", fileInfo.Name.Substring(0, fileInfo.Name.IndexOf('.'))), "", DataViewRowState.CurrentRows);
 
                         try {
-                            this.splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", (object)num, files.Length));
+                            this.splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", num, files.Length));
                             Application.DoEvents();
                             CLS_gMaestraInfo comprobante = new CLS_gMaestraInfo();
                             comprobante = CLS_SATBot.GetgMaestraInfoFromData(comprobante, row[0], this.generalConfig, this.CompanyInfo);
