@@ -125,7 +125,7 @@ namespace AuditaNET.Forms
             selectedRow.XML = this.CurrentSettings.m_gMaestraBAL.GetXML(selectedRow.ID);
             if (!string.IsNullOrEmpty(selectedRow.XML))
             {
-              bool flag = true;
+              bool vigente = true;
               XmlDocument xmlDocument = new XmlDocument();
               DataSet dataSet = new DataSet();
               xmlDocument.LoadXml(selectedRow.XML);
@@ -155,22 +155,22 @@ namespace AuditaNET.Forms
               // the status query. For example, "…-12" at 39 characters becomes the 36-character
               // UUID.
               string uuid = selectedRow.uuid.Length <= 36 ? selectedRow.uuid :  Regex.Replace(selectedRow.uuid, "-[0-9]{1,5}$", "");
-              string str = comprobanteBal.EstatusAnteSAT(selectedRow.RFCEmisor, selectedRow.RFCReceptor, total, uuid);
+              string estatusSAT = comprobanteBal.EstatusAnteSAT(selectedRow.RFCEmisor, selectedRow.RFCReceptor, total, uuid);
               // Any answer other than "VIGENTE" or "CANCELADO" counts as not found. Such rows are
               // left unchanged.
-              if (str != "VIGENTE" && str != "CANCELADO")
+              if (estatusSAT != "VIGENTE" && estatusSAT != "CANCELADO")
                 ++noEncontradosSAT;
-              if (str == "VIGENTE" || str == "CANCELADO")
+              if (estatusSAT == "VIGENTE" || estatusSAT == "CANCELADO")
               {
-                flag = str == "VIGENTE";
-                if (!flag)
+                vigente = estatusSAT == "VIGENTE";
+                if (!vigente)
                   ++canceladosSAT;
                 // The row is saved only when its local cancelled state disagrees with the SAT
                 // status. Matching rows cause no write.
-                if (!selectedRow.Cancelado != flag)
+                if (!selectedRow.Cancelado != vigente)
                 {
-                  selectedRow.Cancelado = !flag;
-                  selectedRow.Informacion = flag ? "Documento Válido" : "Cancelado";
+                  selectedRow.Cancelado = !vigente;
+                  selectedRow.Informacion = vigente ? "Documento Válido" : "Cancelado";
                   if (this.CurrentSettings.m_gMaestraBAL.CancelOnSatellite(selectedRow, this.CurrentSettings.FieldsMaestra))
                   {
                     splashScreenManager1.SetWaitFormDescription(string.Format("Guardando Estatus de Factura {0} de {1}", (index + 1).ToString(), TempGridCheckMarkSelection.SelectedCount.ToString()));
@@ -259,7 +259,7 @@ namespace AuditaNET.Forms
       this.bEnableEvents = false;
       try
       {
-        int num = (int) new xANC290010()
+        new xANC290010()
         {
           CurrentSatellite = this.CurrentSatellite,
           CurrentSettings = this.CurrentSettings
@@ -294,7 +294,7 @@ namespace AuditaNET.Forms
           gMaestraInfoList.Add(this.TempGridCheckMarkSelection.GetSelectedRow(index) as CLS_gMaestraInfo);
         if (gMaestraInfoList.Count > 0)
         {
-          int num = (int) new xANC300010()
+          new xANC300010()
           {
             // MesProceso is the combo index plus one, so index 0 gives month 1.
             CurrentSatellite = this.CurrentSatellite,
@@ -341,7 +341,7 @@ namespace AuditaNET.Forms
             _ProgramName = (this.CurrentSatellite == SatelliteType.AuditaNET ? "AuditaNET" : "Guardata")
           })
           {
-            int num = (int) xanC320010.ShowDialog((IWin32Window) this);
+            xanC320010.ShowDialog(this);
             this.TempGridCheckMarkSelection.ClearSelection();
             // After the report dialog closes, the date filters are reloaded and the selection is
             // cleared.
@@ -432,7 +432,7 @@ namespace AuditaNET.Forms
             if (string.IsNullOrEmpty(selectedRow.XML) || string.Compare(selectedRow.XML.Trim(), string.Empty, true) == 0)
               throw new Exception("El registro seleccionado no contiene el XML. Algunas ocaciones el SAT no regresa el XML verifique el UUID seleccionado en el portal de contribuyente del SAT.");
             xanV100010.gMaestraInfo = selectedRow;
-            int num = (int) xanV100010.ShowDialog();
+            xanV100010.ShowDialog();
           }
         }
         else
@@ -472,7 +472,7 @@ namespace AuditaNET.Forms
               throw new Exception("Este comprobante no tiene Acuse de Cancelación");
             selectedRow.XML = acuseCancelado;
             xanV100010.gMaestraInfo = selectedRow;
-            int num = (int) xanV100010.ShowDialog();
+            xanV100010.ShowDialog();
           }
         }
         else
@@ -508,27 +508,27 @@ namespace AuditaNET.Forms
           if (this.ReportInfo == null)
             throw new Exception("No se ha encontrado el reporte.");
           ArrayList arrayList = new ArrayList();
-          string empty = string.Empty;
+          string ids = string.Empty;
           CLS_QRCodeBAL clsQrCodeBal = new CLS_QRCodeBAL();
           // The same value is used to insert the QR codes and to delete them, so both calls must
           // stay in step.
-          int num = this.CurrentSatellite == SatelliteType.AuditaNET ? 99 : 98;
+          int bookId = this.CurrentSatellite == SatelliteType.AuditaNET ? 99 : 98;
           for (int index = 0; index < this.TempGridCheckMarkSelection.SelectedCount; ++index)
           {
             selectedRow = this.TempGridCheckMarkSelection.GetSelectedRow(index) as CLS_gMaestraInfo;
             // The IDs are joined with commas, for example "12,15,20". The joined text is both the
             // report's single parameter and the key for deleting the QR codes.
-            if (string.IsNullOrEmpty(empty))
-              empty = selectedRow.ID.ToString();
+            if (string.IsNullOrEmpty(ids))
+              ids = selectedRow.ID.ToString();
             else
-              empty = empty + "," + selectedRow.ID;
+              ids = ids + "," + selectedRow.ID;
             CLS_gComprobanteInfo entityObject = this.CurrentSettings.ComprobanteBAL.GetEntityObject(selectedRow.ID);
             // A QR code is built only for rows whose invoice entity is found. Rows without one
             // still have their ID in the report parameter.
             if (entityObject != null)
-              clsQrCodeBal.BuildAndInsertQRCode(num, selectedRow.ID, selectedRow.Total, selectedRow.TipoDeCambio, selectedRow.VersionCFDI, entityObject.SelloCFD, selectedRow.RFCEmisor, selectedRow.RFCReceptor, selectedRow.uuid, 2);
+              clsQrCodeBal.BuildAndInsertQRCode(bookId, selectedRow.ID, selectedRow.Total, selectedRow.TipoDeCambio, selectedRow.VersionCFDI, entityObject.SelloCFD, selectedRow.RFCEmisor, selectedRow.RFCReceptor, selectedRow.uuid, 2);
           }
-          arrayList.Add(empty);
+          arrayList.Add(ids);
           string username = CONFIG.Username;
           string password = CONFIG.Password;
           string connection = CONFIG.SystemConnectionString;
@@ -545,7 +545,7 @@ namespace AuditaNET.Forms
           }
           finally
           {
-            clsQrCodeBal.DeleteQRCode(num, empty);
+            clsQrCodeBal.DeleteQRCode(bookId, ids);
           }
           this.TempGridCheckMarkSelection.ClearSelection();
         }
@@ -638,8 +638,7 @@ namespace AuditaNET.Forms
             fileAttachInfo.ContentType = "PDF";
             // The new attachment ID is saved on the row. Later views then find the PDF through
             // IdPDF.
-            int num = clsFileAttach.Save(fileAttachInfo);
-            selectedRow.IdPDF = num;
+            selectedRow.IdPDF = clsFileAttach.Save(fileAttachInfo);
             this.CurrentSettings.m_gMaestraBAL.Save(selectedRow, (string) null, (CLS_SqlCommandWithTransaction) null);
           }
           }
