@@ -315,14 +315,14 @@ namespace AuditaNET.Forms.Articulo69
                                 throw new Exception("No se encontro el XML");
 
                             XmlDocument doc = new XmlDocument();
-                            string str = gMaestraInfo.XML.Trim();
+                            string xmlText = gMaestraInfo.XML.Trim();
                             // Removes whitespace between tags so the saved file is compact.
                             // Whitespace inside text nodes is kept.
-                            str = Regex.Replace(str, @">\s+<", "><");
+                            xmlText = Regex.Replace(xmlText, @">\s+<", "><");
                             // Files are named RFC_FolioSAT.xml. Two marked rows with the same pair
                             // overwrite each other in the chosen folder.
                             StreamWriter streamWriter = new StreamWriter(Path.Combine(path, string.Format("{0}_{1}.xml", dr["RFC"].ToString(), dr["FolioSAT"].ToString())));
-                            streamWriter.Write(str);
+                            streamWriter.Write(xmlText);
                             streamWriter.Close();
 
 
