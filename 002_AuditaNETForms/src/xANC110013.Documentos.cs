@@ -319,7 +319,7 @@ namespace AuditaNET.Forms
                             throw new Exception("No se ha encontrado el reporte.");
                         }
                         ArrayList list = new ArrayList();
-                        string str = string.Empty;
+                        string listaIds = string.Empty;
                         CLS_QRCodeBAL cls_codebal = new CLS_QRCodeBAL();
                         // QR rows are written and later removed under a type that depends on the
                         // satellite: 99 for AuditaNET, 98 otherwise. The same value must reach
@@ -330,13 +330,13 @@ namespace AuditaNET.Forms
                         for (int j = 0; j < this.TempGridCheckMarkSelection.SelectedCount; j++)
                         {
                             gMaestraInfo = this.TempGridCheckMarkSelection.GetSelectedRow(j) as CLS_gMaestraInfo;
-                            if (string.IsNullOrEmpty(str))
+                            if (string.IsNullOrEmpty(listaIds))
                             {
-                                str = gMaestraInfo.ID.ToString();
+                                listaIds = gMaestraInfo.ID.ToString();
                             }
                             else
                             {
-                                str = $"{str},{gMaestraInfo.ID}";
+                                listaIds = $"{listaIds},{gMaestraInfo.ID}";
                             }
                             CLS_gComprobanteInfo entityObject = this.CurrentSettings.ComprobanteBAL.GetEntityObject(gMaestraInfo.ID);
                             if (entityObject != null)
@@ -345,7 +345,7 @@ namespace AuditaNET.Forms
                             }
                         }
                         // The whole id list goes to the report as a single parameter value.
-                        list.Add(str);
+                        list.Add(listaIds);
                         try
                         {
                             new CLS_Report
@@ -357,7 +357,7 @@ namespace AuditaNET.Forms
                         {
                             // The QR rows are removed only after the report has run, because the
                             // report reads them. They are removed even if PerformReport throws.
-                            cls_codebal.DeleteQRCode(bookId, str);
+                            cls_codebal.DeleteQRCode(bookId, listaIds);
                         }
                         this.TempGridCheckMarkSelection.ClearSelection();
                     }
