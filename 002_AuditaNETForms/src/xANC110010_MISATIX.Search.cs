@@ -690,8 +690,8 @@ namespace AuditaNET.Forms
                     AddOrigen("Recibos de Nómina");
                 }
 
-                List<CLS_gMaestraInfo> list1 = new List<CLS_gMaestraInfo>();
-                List<CLS_gMaestraInfo> list2 = new List<CLS_gMaestraInfo>();
+                List<CLS_gMaestraInfo> vigentes = new List<CLS_gMaestraInfo>();
+                List<CLS_gMaestraInfo> cancelados = new List<CLS_gMaestraInfo>();
                 // These locals hide the form fields with the same names. Each run builds fresh
                 // tables, and only the dictionary below hands them back.
                 DataTable dtNombresImpuestos = new DataTable();
@@ -724,11 +724,11 @@ namespace AuditaNET.Forms
 
                             UpdateOrigen(origenStr.Replace("'", string.Empty));
 
-                            // Rows are split by Cancelado into valid receipts (list1) and
-                            // cancelled receipts (list2). The receiver chooses which to show from
+                            // Rows are split by Cancelado into valid receipts (vigentes) and
+                            // cancelled receipts (cancelados). The receiver chooses which to show from
                             // the status filter.
-                            list1.AddRange(totalesxorigen.FindAll(x => x.Cancelado == false));
-                            list2.AddRange(totalesxorigen.FindAll(x => x.Cancelado == true));
+                            vigentes.AddRange(totalesxorigen.FindAll(x => x.Cancelado == false));
+                            cancelados.AddRange(totalesxorigen.FindAll(x => x.Cancelado == true));
 
                             if (CurrentSettings.ShowTaxes)
                             {
@@ -780,8 +780,8 @@ namespace AuditaNET.Forms
                 }
 
                 Dictionary<string, object> Result = new Dictionary<string, object>();
-                Result.Add("VIGENTES_LIST", list1);
-                Result.Add("CANCELADOS_LIST", list2);
+                Result.Add("VIGENTES_LIST", vigentes);
+                Result.Add("CANCELADOS_LIST", cancelados);
                 Result.Add("NOMBRES_IMPUESTOS", dtNombresImpuestos);
                 Result.Add("FACTURAS_IMPUESTOS", dtFacturasImpuestos);
 
