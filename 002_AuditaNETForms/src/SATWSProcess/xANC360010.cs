@@ -266,11 +266,11 @@ namespace AuditaNET.Forms.SATWSProcess
 			SolicitudGridControl.RefreshDataSource();
 			if (LastNumDocSolicitud > 0)
 			{
-				int num = (((GridView)SolicitudesGridView).DataSource as List<CLS_SolicitudInfo>).FindIndex((CLS_SolicitudInfo x) => x.Id == LastNumDocSolicitud);
+				int num = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>).FindIndex((CLS_SolicitudInfo x) => x.Id == LastNumDocSolicitud);
 				if (num > -1)
 				{
 					LastHndSolicitud = ((ColumnView)SolicitudesGridView).GetRowHandle(num);
-					((GridView)SolicitudesGridView).FocusedRowHandle = LastHndSolicitud;
+					SolicitudesGridView.FocusedRowHandle = LastHndSolicitud;
 					Application.DoEvents();
 				}
 			}
@@ -331,7 +331,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void Execute_EsperaDescarga()
 		{
-			List<CLS_SolicitudInfo> list = (((GridView)SolicitudesGridView).DataSource as List<CLS_SolicitudInfo>);
+			List<CLS_SolicitudInfo> list = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>);
 			list.Sort((CLS_SolicitudInfo x, CLS_SolicitudInfo y) => x.PrioridadEnCola.CompareTo(y.PrioridadEnCola));
 			int num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || x.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion);
 			if (num == -1)
@@ -341,7 +341,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			if (num > -1)
 			{
 				LastHndSolicitud = ((ColumnView)SolicitudesGridView).GetRowHandle(num);
-				((GridView)SolicitudesGridView).FocusedRowHandle = LastHndSolicitud;
+				SolicitudesGridView.FocusedRowHandle = LastHndSolicitud;
 				Application.DoEvents();
 				LoadStepDefault();
 				DownloadBarButtonItem.PerformClick();
@@ -359,20 +359,20 @@ namespace AuditaNET.Forms.SATWSProcess
 		private List<string> Execute_Descarga(ref CLS_SolicitudInfo _SolicitudInfo)
 		{
 			isRecovering = false;
-			List<string> list = new List<string>();
+			List<string> rutasZip = new List<string>();
 			string msg = string.Empty;
-			string text = GeneralInfo.DownloadZipPath;
-			string text2 = Path.Combine(text, _SolicitudInfo.IdSolicitud);
-			if (!Directory.Exists(text2))
+			string carpetaDescargas = GeneralInfo.DownloadZipPath;
+			string carpetaSolicitud = Path.Combine(carpetaDescargas, _SolicitudInfo.IdSolicitud);
+			if (!Directory.Exists(carpetaSolicitud))
 			{
-				Directory.CreateDirectory(text2);
+				Directory.CreateDirectory(carpetaSolicitud);
 			}
-			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(0);
+			int rowHandle = ProgressGridView.GetRowHandle(0);
 			if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, SolicitudSAT.Status.Descargando))
 			{
 				ChangeStatusProgress(rowHandle, 0, "En Proceso", "Descargando...");
 				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Descargando);
-				List<CLS_DescargaInfo> list2 = new List<CLS_DescargaInfo>();
+				List<CLS_DescargaInfo> descargas = new List<CLS_DescargaInfo>();
 				CLS_VerificacionInfo cLS_VerificacionInfo = new CLS_Verificacion_BAL().GetEntityObjectByFilter(string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''")));
 				if (cLS_VerificacionInfo == null)
 				{
@@ -387,106 +387,106 @@ namespace AuditaNET.Forms.SATWSProcess
 					throw new Exception("No se encontraron los paquetes de la solicitud");
 				}
 				CLS_Descarga_BAL cLS_Descarga_BAL = new CLS_Descarga_BAL();
-				int num = 0;
+				int paquetesDescargados = 0;
 				foreach (CLS_PaqueteInfo paquete in cLS_VerificacionInfo.Paquetes)
 				{
-					CLS_DescargaInfo cLS_DescargaInfo = Classes.CLS_SATWSProcess.DownloadFromSWSATOneByOne(ref _SolicitudInfo, text, ref msg, paquete);
+					CLS_DescargaInfo cLS_DescargaInfo = Classes.CLS_SATWSProcess.DownloadFromSWSATOneByOne(ref _SolicitudInfo, carpetaDescargas, ref msg, paquete);
 					if (!string.IsNullOrEmpty(msg))
 					{
 						throw new Exception(msg);
 					}
-					list2.Add(cLS_DescargaInfo);
-					list.Add(cLS_DescargaInfo.RutaZip);
+					descargas.Add(cLS_DescargaInfo);
+					rutasZip.Add(cLS_DescargaInfo.RutaZip);
 					cLS_Descarga_BAL.Save(cLS_DescargaInfo);
 					SaveDownloadOnServer(cLS_DescargaInfo, _SolicitudInfo);
-					num++;
-					ChangeStatusProgress(rowHandle, num * 100 / cLS_VerificacionInfo.Paquetes.Count, "En Proceso", "Descargando...");
+					paquetesDescargados++;
+					ChangeStatusProgress(rowHandle, paquetesDescargados * 100 / cLS_VerificacionInfo.Paquetes.Count, "En Proceso", "Descargando...");
 				}
-				foreach (CLS_DescargaInfo item in list2)
+				foreach (CLS_DescargaInfo item in descargas)
 				{
-					list.Add(item.RutaZip);
+					rutasZip.Add(item.RutaZip);
 					cLS_Descarga_BAL.Save(item);
 					SaveDownloadOnServer(item, _SolicitudInfo);
 				}
-				ChangeStatusProgress(rowHandle, 100, "Completo", text2);
-				NumeroPaquetes = list2.Count;
+				ChangeStatusProgress(rowHandle, 100, "Completo", carpetaSolicitud);
+				NumeroPaquetes = descargas.Count;
 				if (RLocal)
 				{
-					double num2 = 0.0;
-					foreach (CLS_DescargaInfo item2 in list2)
+					double progresoLocal = 0.0;
+					foreach (CLS_DescargaInfo item2 in descargas)
 					{
-						rowHandle = ((GridView)ProgressGridView).GetRowHandle(1);
-						ChangeStatusProgress(rowHandle, (int)num2, "En Proceso", string.Format("Subiendo localmente paquete [{0}]... ", item2.IdPaquete));
+						rowHandle = ProgressGridView.GetRowHandle(1);
+						ChangeStatusProgress(rowHandle, (int)progresoLocal, "En Proceso", string.Format("Subiendo localmente paquete [{0}]... ", item2.IdPaquete));
 						UploadZip(item2.RutaZip, item2.IdPaquete, _SolicitudInfo.Id, _SolicitudInfo.IdSolicitud);
-						num2 += 100.0 / (double)list2.Count;
+						progresoLocal += 100.0 / descargas.Count;
 					}
 					ChangeStatusProgress(rowHandle, 100, "Completo", "Correcto!");
 				}
 				if (RCentral)
 				{
-					double num3 = 0.0;
-					foreach (CLS_DescargaInfo item3 in list2)
+					double progresoCentral = 0.0;
+					foreach (CLS_DescargaInfo item3 in descargas)
 					{
-						rowHandle = ((GridView)ProgressGridView).GetRowHandle(2);
+						rowHandle = ProgressGridView.GetRowHandle(2);
 						if (!RLocal)
 						{
 							rowHandle--;
 						}
-						ChangeStatusProgress(rowHandle, (int)num3, "En Proceso", string.Format("Subiendo centralizadamente paquete [{0}]... ", item3.IdPaquete));
-						int num4 = 0;
-						for (bool flag = false; num4 < 3 && !flag; num4++)
+						ChangeStatusProgress(rowHandle, (int)progresoCentral, "En Proceso", string.Format("Subiendo centralizadamente paquete [{0}]... ", item3.IdPaquete));
+						int intento = 0;
+						for (bool subido = false; intento < 3 && !subido; intento++)
 						{
-							flag = string.IsNullOrEmpty(UploadWSZip(item3));
+							subido = string.IsNullOrEmpty(UploadWSZip(item3));
 						}
-						num3 += 100.0 / (double)list2.Count;
+						progresoCentral += 100.0 / descargas.Count;
 					}
 					ChangeStatusProgress(rowHandle, 100, "Completo", "Correcto!");
 				}
 				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Descargada);
 				new Classes.CLS_RequestService().UpdateStatusRequestOnServer(_SolicitudInfo, "Descargada");
 			}
-			return list;
+			return rutasZip;
 		}
 
 		private List<string> Execute_Recuperacion(ref CLS_SolicitudInfo _SolicitudInfo)
 		{
 			isRecovering = true;
-			List<string> list = new List<string>();
-			string text = Path.Combine(GeneralInfo.DownloadZipPath, _SolicitudInfo.IdSolicitud);
-			if (!Directory.Exists(text))
+			List<string> rutasZip = new List<string>();
+			string carpetaSolicitud = Path.Combine(GeneralInfo.DownloadZipPath, _SolicitudInfo.IdSolicitud);
+			if (!Directory.Exists(carpetaSolicitud))
 			{
-				Directory.CreateDirectory(text);
+				Directory.CreateDirectory(carpetaSolicitud);
 			}
-			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(0);
+			int rowHandle = ProgressGridView.GetRowHandle(0);
 			if (CanExecuteStep(_SolicitudInfo.EstatusAuditaNET, SolicitudSAT.Status.Recuperando))
 			{
 				ChangeStatusProgress(rowHandle, 0, "En Proceso", "Recuperando...");
 				MessageToSplash("Recuperando paquetes", "Espere... esto puede tardar varios minutos...");
 				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Recuperando);
 				CLS_Descarga_BAL cLS_Descarga_BAL = new CLS_Descarga_BAL();
-				string text2 = string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''"));
-				List<CLS_DescargaInfo> list2 = cLS_Descarga_BAL.GetEntityObjectByFilter(text2);
+				string filtro = string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''"));
+				List<CLS_DescargaInfo> descargas = cLS_Descarga_BAL.GetEntityObjectByFilter(filtro);
 				foreach (CLS_DescargaInfo iDescargaServer in GetDownloadsFromServer(_SolicitudInfo))
 				{
-					if (!list2.Exists((CLS_DescargaInfo x) => x.IdPaquete == iDescargaServer.IdPaquete))
+					if (!descargas.Exists((CLS_DescargaInfo x) => x.IdPaquete == iDescargaServer.IdPaquete))
 					{
-						list2.Add(iDescargaServer);
+						descargas.Add(iDescargaServer);
 					}
 				}
-				List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo> list3 = null;
-				string text3 = string.Format("{1}{0}", Environment.NewLine, "Resultado de recuperación:");
-				string text4 = string.Empty;
+				List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo> adjuntos = null;
+				string resultado = string.Format("{1}{0}", Environment.NewLine, "Resultado de recuperación:");
+				string errores = string.Empty;
 				NorlaTix.StorageManager storageManager = new NorlaTix.StorageManager(CONFIG.SystemConnectionString);
 				int bookId = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().GetBookId(_maestra.GetHeaderTableName("SATWSDescarga"));
-				foreach (CLS_DescargaInfo item in list2)
+				foreach (CLS_DescargaInfo item in descargas)
 				{
 					if (File.Exists(item.RutaZip))
 					{
-						list.Add(item.RutaZip);
-						text3 += string.Format("Paquete {1} recuperado del disco [{2}].{0}", Environment.NewLine, item.IdPaquete, item.RutaZip);
+						rutasZip.Add(item.RutaZip);
+						resultado += string.Format("Paquete {1} recuperado del disco [{2}].{0}", Environment.NewLine, item.IdPaquete, item.RutaZip);
 						continue;
 					}
-					bool flag = false;
+					bool recuperadoLocal = false;
 					try
 					{
 						NorlaTix.Entities.Filter filter = new NorlaTix.Entities.Filter
@@ -507,23 +507,23 @@ namespace AuditaNET.Forms.SATWSProcess
 						{
 							throw new Exception(string.Empty);
 						}
-						string text5 = string.Format("{0}\\{1}", text, item.NombreZip);
+						string rutaZipLocal = string.Format("{0}\\{1}", carpetaSolicitud, item.NombreZip);
 						MemoryStream memoryStream = new MemoryStream();
 						document.FileData.CopyTo(memoryStream);
 						memoryStream.Position = 0L;
 						byte[] bytes = memoryStream.ToArray();
-						LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(text5, bytes);
-						list.Add(text5);
-						item.RutaZip = text5;
+						LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(rutaZipLocal, bytes);
+						rutasZip.Add(rutaZipLocal);
+						item.RutaZip = rutaZipLocal;
 						cLS_Descarga_BAL.Save(item);
-						text3 += string.Format("Paquete {1} recuperado de la base de datos local [{2}].{0}", Environment.NewLine, item.IdPaquete, text5);
-						flag = true;
+						resultado += string.Format("Paquete {1} recuperado de la base de datos local [{2}].{0}", Environment.NewLine, item.IdPaquete, rutaZipLocal);
+						recuperadoLocal = true;
 					}
 					catch
 					{
-						flag = false;
+						recuperadoLocal = false;
 					}
-					if (flag)
+					if (recuperadoLocal)
 					{
 						continue;
 					}
@@ -534,12 +534,12 @@ namespace AuditaNET.Forms.SATWSProcess
 						{
 							throw new Exception("No se econtró el paquete en el servidor central");
 						}
-						string text6 = string.Format("{0}\\{1}", text, item.NombreZip);
-						LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(text6, fileAsByteArray);
-						list.Add(text6);
-						item.RutaZip = text6;
+						string rutaZipCentral = string.Format("{0}\\{1}", carpetaSolicitud, item.NombreZip);
+						LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(rutaZipCentral, fileAsByteArray);
+						rutasZip.Add(rutaZipCentral);
+						item.RutaZip = rutaZipCentral;
 						cLS_Descarga_BAL.Save(item);
-						text3 += string.Format("Paquete {1} recuperado de la base de datos central [{2}].{0}", Environment.NewLine, item.IdPaquete, text6);
+						resultado += string.Format("Paquete {1} recuperado de la base de datos central [{2}].{0}", Environment.NewLine, item.IdPaquete, rutaZipCentral);
 						try
 						{
 							SaveRecordOnServer(item);
@@ -552,73 +552,73 @@ namespace AuditaNET.Forms.SATWSProcess
 					{
 						if (!string.IsNullOrEmpty(ex2.Message))
 						{
-							text4 += string.Format("Error al recuperar paquete {0}.{2} {1}{2}", item.IdPaquete, ex2.Message, Environment.NewLine);
+							errores += string.Format("Error al recuperar paquete {0}.{2} {1}{2}", item.IdPaquete, ex2.Message, Environment.NewLine);
 						}
 					}
 				}
 				CloseSplash();
-				ChangeStatusProgress(rowHandle, 100, "Completo", text);
-				NumeroPaquetes = list.Count;
-				if (NumeroPaquetes != list2.Count)
+				ChangeStatusProgress(rowHandle, 100, "Completo", carpetaSolicitud);
+				NumeroPaquetes = rutasZip.Count;
+				if (NumeroPaquetes != descargas.Count)
 				{
-					throw new Exception("No se pudieron recuperar todos los paquetes. Contacte soporte técnico.\n" + text4);
+					throw new Exception("No se pudieron recuperar todos los paquetes. Contacte soporte técnico.\n" + errores);
 				}
 				if (RLocal)
 				{
-					list3 = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach().FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
+					adjuntos = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileAttach().FindBy(new LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
 					{
 						ProgramSec = _SolicitudInfo.IdSolicitud
 					}, IncludeFile: false);
-					if (list3 == null)
+					if (adjuntos == null)
 					{
-						list3 = new List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo>();
+						adjuntos = new List<LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo>();
 					}
-					double num = 0.0;
-					foreach (CLS_DescargaInfo item2 in list2)
+					double progresoLocal = 0.0;
+					foreach (CLS_DescargaInfo item2 in descargas)
 					{
-						rowHandle = ((GridView)ProgressGridView).GetRowHandle(1);
-						ChangeStatusProgress(rowHandle, (int)num, "En Proceso", string.Format("Guardando paquete [{0}]... ", item2.IdPaquete));
-						if (list3.Find((LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo x) => x.FileName == item2.NombreZip) == null)
+						rowHandle = ProgressGridView.GetRowHandle(1);
+						ChangeStatusProgress(rowHandle, (int)progresoLocal, "En Proceso", string.Format("Guardando paquete [{0}]... ", item2.IdPaquete));
+						if (adjuntos.Find((LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo x) => x.FileName == item2.NombreZip) == null)
 						{
-							string text7 = string.Format("{0}\\{1}", text, item2.NombreZip);
-							UploadZip(text7, item2.IdPaquete, _SolicitudInfo.Id, _SolicitudInfo.IdSolicitud);
+							string rutaZip = string.Format("{0}\\{1}", carpetaSolicitud, item2.NombreZip);
+							UploadZip(rutaZip, item2.IdPaquete, _SolicitudInfo.Id, _SolicitudInfo.IdSolicitud);
 						}
-						num += 100.0 / (double)list2.Count;
+						progresoLocal += 100.0 / descargas.Count;
 					}
 					ChangeStatusProgress(rowHandle, 100, "Completo", "Correcto!");
 				}
 				if (RCentral)
 				{
-					double num2 = 0.0;
-					foreach (CLS_DescargaInfo iDescarga in list2)
+					double progresoCentral = 0.0;
+					foreach (CLS_DescargaInfo iDescarga in descargas)
 					{
-						rowHandle = ((GridView)ProgressGridView).GetRowHandle(2);
+						rowHandle = ProgressGridView.GetRowHandle(2);
 						if (!RLocal)
 						{
 							rowHandle--;
 						}
-						ChangeStatusProgress(rowHandle, (int)num2, "En Proceso", string.Format("Subiendo paquete [{0}]... ", iDescarga.IdPaquete));
+						ChangeStatusProgress(rowHandle, (int)progresoCentral, "En Proceso", string.Format("Subiendo paquete [{0}]... ", iDescarga.IdPaquete));
 						if (!ExistsPackageFromServer(iDescarga))
 						{
-							int num3 = 0;
-							for (bool flag2 = false; num3 < 3 && !flag2; num3++)
+							int intento = 0;
+							for (bool subido = false; intento < 3 && !subido; intento++)
 							{
-								flag2 = string.IsNullOrEmpty(UploadWSZip(iDescarga));
+								subido = string.IsNullOrEmpty(UploadWSZip(iDescarga));
 							}
 						}
-						num2 += 100.0 / (double)list2.Count;
+						progresoCentral += 100.0 / descargas.Count;
 					}
 					ChangeStatusProgress(rowHandle, 100, "Completo", "Correcto!");
 				}
 			}
-			return list;
+			return rutasZip;
 		}
 
 		private string Execute_Extraccion(ref CLS_SolicitudInfo _WSSolicitud, List<string> FileNameZip)
 		{
 			string downloadZipPath = GeneralInfo.DownloadZipPath;
 			string text = Path.Combine(downloadZipPath, _WSSolicitud.IdSolicitud);
-			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(3);
+			int rowHandle = ProgressGridView.GetRowHandle(3);
 			if (!RLocal)
 			{
 				rowHandle--;
@@ -633,7 +633,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				ProcesoExtraccion = 0;
 				foreach (string item in FileNameZip)
 				{
-					((GridView)ProgressGridView).SetRowCellValue(rowHandle, EsatusGridColumn, "Procesando...");
+					ProgressGridView.SetRowCellValue(rowHandle, EsatusGridColumn, "Procesando...");
 					if (!Directory.Exists(text))
 					{
 						Directory.CreateDirectory(text);
@@ -649,7 +649,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			}
 			else
 			{
-				((GridView)ProgressGridView).SetRowCellValue(rowHandle, ProgresoGridColumn, 100);
+				ProgressGridView.SetRowCellValue(rowHandle, ProgresoGridColumn, 100);
 			}
 			ChangeStatusProgress(rowHandle, 100, "Completo", Path.Combine(downloadZipPath, _WSSolicitud.IdSolicitud));
 			return text;
@@ -658,7 +658,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		private void Execute_Importacion(ref CLS_SolicitudInfo _WSSolicitud, string FinalPathZip)
 		{
 			ChangeEstatus(ref _WSSolicitud, SolicitudSAT.Status.Importando);
-			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(4);
+			int rowHandle = ProgressGridView.GetRowHandle(4);
 			if (!RLocal)
 			{
 				rowHandle--;
@@ -743,15 +743,15 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void ChangeStatusProgress(int rwHndl, int proceso, string estado, string msj)
 		{
-			((GridView)ProgressGridView).SetRowCellValue(rwHndl, ProgresoGridColumn, proceso);
-			((GridView)ProgressGridView).SetRowCellValue(rwHndl, EsatusGridColumn, estado);
-			((GridView)ProgressGridView).SetRowCellValue(rwHndl, MensajeGridColumn, msj);
+			ProgressGridView.SetRowCellValue(rwHndl, ProgresoGridColumn, proceso);
+			ProgressGridView.SetRowCellValue(rwHndl, EsatusGridColumn, estado);
+			ProgressGridView.SetRowCellValue(rwHndl, MensajeGridColumn, msj);
 			Application.DoEvents();
 		}
 
 		private bool CanExecuteDownload(ref CLS_SolicitudInfo _WSSolicitud)
 		{
-			CLS_SolicitudInfo cLS_SolicitudInfo = (((GridView)SolicitudesGridView).DataSource as List<CLS_SolicitudInfo>).Find((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Descargando || x.EstatusAuditaNET == SolicitudSAT.Status.Importando || x.EstatusAuditaNET == SolicitudSAT.Status.Extrayendo || x.EstatusAuditaNET == SolicitudSAT.Status.Recuperando);
+			CLS_SolicitudInfo cLS_SolicitudInfo = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>).Find((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Descargando || x.EstatusAuditaNET == SolicitudSAT.Status.Importando || x.EstatusAuditaNET == SolicitudSAT.Status.Extrayendo || x.EstatusAuditaNET == SolicitudSAT.Status.Recuperando);
 			if (cLS_SolicitudInfo != null)
 			{
 				if (cLS_SolicitudInfo.Id == _WSSolicitud.Id)
@@ -803,7 +803,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			if (e.EventType == Ionic.Zip.ZipProgressEventType.Extracting_AfterExtractEntry)
 			{
 				double progressPercentage = e.EntriesExtracted * 100 / e.EntriesTotal;
-				int rowHandle = ((GridView)ProgressGridView).GetRowHandle(3);
+				int rowHandle = ProgressGridView.GetRowHandle(3);
 				if (!RLocal)
 				{
 					rowHandle--;
@@ -812,7 +812,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				{
 					rowHandle--;
 				}
-				((GridView)ProgressGridView).SetRowCellValue(rowHandle, ProgresoGridColumn, (int)Math.Round(progressPercentage / (double)NumeroPaquetes) + ProcesoExtraccion);
+				ProgressGridView.SetRowCellValue(rowHandle, ProgresoGridColumn, (int)Math.Round(progressPercentage / (double)NumeroPaquetes) + ProcesoExtraccion);
 				Application.DoEvents();
 			}
 		}
@@ -1087,12 +1087,12 @@ namespace AuditaNET.Forms.SATWSProcess
 			bool flag = false;
 			Processing = true;
 			base.Cursor = Cursors.WaitCursor;
-			int[] selectedRows = ((GridView)SolicitudesGridView).GetSelectedRows();
+			int[] selectedRows = SolicitudesGridView.GetSelectedRows();
 			if (selectedRows.Length == 0)
 			{
 				throw new Exception("No ha seleccionado la solicitud");
 			}
-			CLS_SolicitudInfo cLS_SolicitudInfo = ((GridView)SolicitudesGridView).GetRow(selectedRows[0]) as CLS_SolicitudInfo;
+			CLS_SolicitudInfo cLS_SolicitudInfo = SolicitudesGridView.GetRow(selectedRows[0]) as CLS_SolicitudInfo;
 			try
 			{
 				if (!CanExecuteDownload(ref cLS_SolicitudInfo))
@@ -1100,7 +1100,7 @@ namespace AuditaNET.Forms.SATWSProcess
 					flag = true;
 					return;
 				}
-				((GridView)ProgressGridView).ViewCaption = string.Format("Progreso de Solicitud [IdSolicitud={0}]", cLS_SolicitudInfo.IdSolicitud);
+				ProgressGridView.ViewCaption = string.Format("Progreso de Solicitud [IdSolicitud={0}]", cLS_SolicitudInfo.IdSolicitud);
 				LastNumDocSolicitud = cLS_SolicitudInfo.Id;
 				LoadStepDefault();
 				List<string> FileNameZip = new List<string>();
@@ -1210,7 +1210,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				return;
 			}
 			MssgImport = e.Result.ToString();
-			int rowHandle = ((GridView)ProgressGridView).GetRowHandle(4);
+			int rowHandle = ProgressGridView.GetRowHandle(4);
 			if (!RLocal)
 			{
 				rowHandle--;
@@ -1219,16 +1219,16 @@ namespace AuditaNET.Forms.SATWSProcess
 			{
 				rowHandle--;
 			}
-			((GridView)ProgressGridView).SetRowCellValue(rowHandle, EsatusGridColumn, string.IsNullOrEmpty(MssgImport) ? "Completo" : "Error");
-			((GridView)ProgressGridView).SetRowCellValue(rowHandle, MensajeGridColumn, string.IsNullOrEmpty(MssgImport) ? "OK" : MssgImport);
+			ProgressGridView.SetRowCellValue(rowHandle, EsatusGridColumn, string.IsNullOrEmpty(MssgImport) ? "Completo" : "Error");
+			ProgressGridView.SetRowCellValue(rowHandle, MensajeGridColumn, string.IsNullOrEmpty(MssgImport) ? "OK" : MssgImport);
 			if (string.IsNullOrEmpty(MssgImport))
 			{
-				((GridView)ProgressGridView).SetRowCellValue(rowHandle, ProgresoGridColumn, 100);
+				ProgressGridView.SetRowCellValue(rowHandle, ProgresoGridColumn, 100);
 			}
 			Application.DoEvents();
 			SetProgramMessage(string.Empty);
 			ImportTimer.Stop();
-			CLS_SolicitudInfo cLS_SolicitudInfo = ((GridView)SolicitudesGridView).GetRow(LastHndSolicitud) as CLS_SolicitudInfo;
+			CLS_SolicitudInfo cLS_SolicitudInfo = SolicitudesGridView.GetRow(LastHndSolicitud) as CLS_SolicitudInfo;
 			new Classes.CLS_RequestService().UpdateStatusRequestOnServer(cLS_SolicitudInfo, "Importada");
 			ChangeEstatus(ref cLS_SolicitudInfo, isRecovering ? SolicitudSAT.Status.Recuperada : SolicitudSAT.Status.Importada);
 			LastNumDocSolicitud = 0;
@@ -1258,7 +1258,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			try
 			{
-				int rowHandle = ((GridView)ProgressGridView).GetRowHandle(4);
+				int rowHandle = ProgressGridView.GetRowHandle(4);
 				if (!RLocal)
 				{
 					rowHandle--;
@@ -1267,8 +1267,8 @@ namespace AuditaNET.Forms.SATWSProcess
 				{
 					rowHandle--;
 				}
-				((GridView)ProgressGridView).SetRowCellValue(rowHandle, ProgresoGridColumn, ImportBAL.Message.Progress);
-				((GridView)ProgressGridView).SetRowCellValue(rowHandle, MensajeGridColumn, ImportBAL.Message.Content);
+				ProgressGridView.SetRowCellValue(rowHandle, ProgresoGridColumn, ImportBAL.Message.Progress);
+				ProgressGridView.SetRowCellValue(rowHandle, MensajeGridColumn, ImportBAL.Message.Content);
 				SetProgramMessage(ImportBAL.Message.Title);
 				Application.DoEvents();
 				if (ImportBAL.Message.Progress == 100)
