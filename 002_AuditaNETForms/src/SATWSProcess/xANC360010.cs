@@ -228,12 +228,12 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void LoadData()
 		{
-			List<CLS_SolicitudInfo> list = new List<CLS_SolicitudInfo>();
-			int[] array = new int[0];
+			List<CLS_SolicitudInfo> solicitudes = new List<CLS_SolicitudInfo>();
+			int[] estatus = new int[0];
 			switch (GeneralInfo.ImportacionAutomatica)
 			{
 			case CLS_GeneralConfig_Info.TipoImportacion.Automatica:
-				array = new int[13]
+				estatus = new int[13]
 				{
 					3,
 					10,
@@ -251,7 +251,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				};
 				break;
 			case CLS_GeneralConfig_Info.TipoImportacion.Manual:
-				array = new int[4]
+				estatus = new int[4]
 				{
 					3,
 					10,
@@ -260,16 +260,16 @@ namespace AuditaNET.Forms.SATWSProcess
 				};
 				break;
 			}
-			list = SATSolicitudBAL.GetEntityObjectByEstatus(array);
-			list = list.FindAll((CLS_SolicitudInfo x) => x.TipoSolicitud == "CFDI");
-			SolicitudGridControl.DataSource = list;
+			solicitudes = SATSolicitudBAL.GetEntityObjectByEstatus(estatus);
+			solicitudes = solicitudes.FindAll((CLS_SolicitudInfo x) => x.TipoSolicitud == "CFDI");
+			SolicitudGridControl.DataSource = solicitudes;
 			SolicitudGridControl.RefreshDataSource();
 			if (LastNumDocSolicitud > 0)
 			{
-				int num = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>).FindIndex((CLS_SolicitudInfo x) => x.Id == LastNumDocSolicitud);
-				if (num > -1)
+				int indice = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>).FindIndex((CLS_SolicitudInfo x) => x.Id == LastNumDocSolicitud);
+				if (indice > -1)
 				{
-					LastHndSolicitud = ((ColumnView)SolicitudesGridView).GetRowHandle(num);
+					LastHndSolicitud = ((ColumnView)SolicitudesGridView).GetRowHandle(indice);
 					SolicitudesGridView.FocusedRowHandle = LastHndSolicitud;
 					Application.DoEvents();
 				}
@@ -278,8 +278,8 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void LoadStepDefault()
 		{
-			List<StepProcess> list = new List<StepProcess>();
-			list.Add(new StepProcess
+			List<StepProcess> pasos = new List<StepProcess>();
+			pasos.Add(new StepProcess
 			{
 				Paso = 1,
 				Descripcion = Step.Descargando,
@@ -289,7 +289,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			});
 			if (RLocal)
 			{
-				list.Add(new StepProcess
+				pasos.Add(new StepProcess
 				{
 					Paso = 2,
 					Descripcion = Step.RespaldandoLocal,
@@ -300,7 +300,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			}
 			if (RCentral)
 			{
-				list.Add(new StepProcess
+				pasos.Add(new StepProcess
 				{
 					Paso = 3,
 					Descripcion = Step.RespaldandoCentral,
@@ -309,7 +309,7 @@ namespace AuditaNET.Forms.SATWSProcess
 					Mensaje = string.Empty
 				});
 			}
-			list.Add(new StepProcess
+			pasos.Add(new StepProcess
 			{
 				Paso = 4,
 				Descripcion = Step.Extrayendo,
@@ -317,7 +317,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				Estatus = "En espera",
 				Mensaje = string.Empty
 			});
-			list.Add(new StepProcess
+			pasos.Add(new StepProcess
 			{
 				Paso = 5,
 				Descripcion = Step.Importando,
@@ -325,22 +325,22 @@ namespace AuditaNET.Forms.SATWSProcess
 				Estatus = "En espera",
 				Mensaje = string.Empty
 			});
-			ProgressGridControl.DataSource = list;
+			ProgressGridControl.DataSource = pasos;
 			ProgressGridControl.RefreshDataSource();
 		}
 
 		private void Execute_EsperaDescarga()
 		{
-			List<CLS_SolicitudInfo> list = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>);
-			list.Sort((CLS_SolicitudInfo x, CLS_SolicitudInfo y) => x.PrioridadEnCola.CompareTo(y.PrioridadEnCola));
-			int num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || x.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion);
-			if (num == -1)
+			List<CLS_SolicitudInfo> solicitudes = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>);
+			solicitudes.Sort((CLS_SolicitudInfo x, CLS_SolicitudInfo y) => x.PrioridadEnCola.CompareTo(y.PrioridadEnCola));
+			int indice = solicitudes.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || x.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion);
+			if (indice == -1)
 			{
-				num = list.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Aceptada);
+				indice = solicitudes.FindIndex((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Aceptada);
 			}
-			if (num > -1)
+			if (indice > -1)
 			{
-				LastHndSolicitud = ((ColumnView)SolicitudesGridView).GetRowHandle(num);
+				LastHndSolicitud = ((ColumnView)SolicitudesGridView).GetRowHandle(indice);
 				SolicitudesGridView.FocusedRowHandle = LastHndSolicitud;
 				Application.DoEvents();
 				LoadStepDefault();
@@ -617,7 +617,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		private string Execute_Extraccion(ref CLS_SolicitudInfo _WSSolicitud, List<string> FileNameZip)
 		{
 			string downloadZipPath = GeneralInfo.DownloadZipPath;
-			string text = Path.Combine(downloadZipPath, _WSSolicitud.IdSolicitud);
+			string carpetaSolicitud = Path.Combine(downloadZipPath, _WSSolicitud.IdSolicitud);
 			int rowHandle = ProgressGridView.GetRowHandle(3);
 			if (!RLocal)
 			{
@@ -634,14 +634,14 @@ namespace AuditaNET.Forms.SATWSProcess
 				foreach (string item in FileNameZip)
 				{
 					ProgressGridView.SetRowCellValue(rowHandle, EsatusGridColumn, "Procesando...");
-					if (!Directory.Exists(text))
+					if (!Directory.Exists(carpetaSolicitud))
 					{
-						Directory.CreateDirectory(text);
+						Directory.CreateDirectory(carpetaSolicitud);
 					}
 					using (Ionic.Zip.ZipFile zipFile = Ionic.Zip.ZipFile.Read(item))
 					{
 						zipFile.ExtractProgress += Zip_ExtractProgress;
-						zipFile.ExtractAll(text, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently);
+						zipFile.ExtractAll(carpetaSolicitud, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently);
 						zipFile.Dispose();
 					}
 					ProcesoExtraccion += 100 / NumeroPaquetes;
@@ -652,7 +652,7 @@ namespace AuditaNET.Forms.SATWSProcess
 				ProgressGridView.SetRowCellValue(rowHandle, ProgresoGridColumn, 100);
 			}
 			ChangeStatusProgress(rowHandle, 100, "Completo", Path.Combine(downloadZipPath, _WSSolicitud.IdSolicitud));
-			return text;
+			return carpetaSolicitud;
 		}
 
 		private void Execute_Importacion(ref CLS_SolicitudInfo _WSSolicitud, string FinalPathZip)
@@ -731,10 +731,10 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void ChangeEstatus(ref CLS_SolicitudInfo _WSSolicitud, SolicitudSAT.Status WsEstatus)
 		{
-			bool flag = _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion;
+			bool enEspera = _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaDescarga || _WSSolicitud.EstatusAuditaNET == SolicitudSAT.Status.EsperaRecuperacion;
 			_WSSolicitud.EstatusAuditaNET = WsEstatus;
 			SATSolicitudBAL.Save(_WSSolicitud);
-			if (flag)
+			if (enEspera)
 			{
 				SATSolicitudBAL.RemovePriority(_WSSolicitud.Id);
 			}
@@ -973,7 +973,7 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			try
 			{
-				List<CLS_DescargaInfo> list = new List<CLS_DescargaInfo>();
+				List<CLS_DescargaInfo> descargas = new List<CLS_DescargaInfo>();
 				Classes.CLS_RequestService cLS_RequestService = new Classes.CLS_RequestService();
 				Dictionary<string, string> dictionary = new Dictionary<string, string>();
 				dictionary.Add("RequestId", cLS_RequestService.GetRequestIdOnServer(SATWSSolicitudInfo).ToString());
@@ -991,7 +991,7 @@ namespace AuditaNET.Forms.SATWSProcess
 					while (enumerator.MoveNext())
 					{
 						XElement current = enumerator.Current;
-						list.Add(new CLS_DescargaInfo
+						descargas.Add(new CLS_DescargaInfo
 						{
 							IdPaquete = AuditaNET.Classes.CLS_RequestService.DecryptContent(current.Attribute("IdPackageSAT").Value),
 							RutaZip = AuditaNET.Classes.CLS_RequestService.DecryptContent(current.Attribute("PathZip").Value),
@@ -1000,7 +1000,7 @@ namespace AuditaNET.Forms.SATWSProcess
 						});
 					}
 				}
-				return list;
+				return descargas;
 			}
 			catch (Exception ex)
 			{
@@ -1084,7 +1084,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private void DownloadBarButtonItem_ItemClick(object sender, ItemClickEventArgs e)
 		{
-			bool flag = false;
+			bool sinDescarga = false;
 			Processing = true;
 			base.Cursor = Cursors.WaitCursor;
 			int[] selectedRows = SolicitudesGridView.GetSelectedRows();
@@ -1097,7 +1097,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			{
 				if (!CanExecuteDownload(ref cLS_SolicitudInfo))
 				{
-					flag = true;
+					sinDescarga = true;
 					return;
 				}
 				ProgressGridView.ViewCaption = string.Format("Progreso de Solicitud [IdSolicitud={0}]", cLS_SolicitudInfo.IdSolicitud);
@@ -1175,7 +1175,7 @@ namespace AuditaNET.Forms.SATWSProcess
 			}
 			finally
 			{
-				if (!flag)
+				if (!sinDescarga)
 				{
 					CloseSplash();
 				}
