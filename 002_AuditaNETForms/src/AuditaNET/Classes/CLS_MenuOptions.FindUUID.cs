@@ -311,7 +311,7 @@ namespace AuditaNET.Classes
 				// ends the loop.
 				while (flag_intento) {
 					m_Attempt = m_Attempt + 1;
-					bool flag = true;
+					bool sesionIniciada = true;
 					var loginSAT = new AuditaNET.Forms.SATProcess.xANC100013();
 					// The login form is shrunk to 5x5 so the login runs with the window barely
 					// visible.
@@ -319,26 +319,26 @@ namespace AuditaNET.Classes
 					loginSAT.AttemptLogin = m_Attempt;
 					loginSAT.ShowDialog();
 					if (!string.IsNullOrEmpty(loginSAT.ErrorMessage)) {
-						flag = false;
+						sesionIniciada = false;
 					} else if (loginSAT.WebBrowserSAT == null) {
-						flag = false;
+						sesionIniciada = false;
 					} else if (loginSAT.WebBrowserSAT != null) {
 						// Success requires landing on the portal home URL exactly, including the
 						// trailing slash, and finding the search panel element on the page.
 						if (loginSAT.WebBrowserSAT.Url.ToString() != "https://portalcfdi.facturaelectronica.sat.gob.mx/") {
-							flag = false;
+							sesionIniciada = false;
 						} else if (loginSAT.WebBrowserSAT != null && loginSAT.WebBrowserSAT.Document != null) {
 							if (loginSAT.WebBrowserSAT.Document.GetElementById("ctl00_MainContent_UpnlBusqueda") == null) {
-								flag = false;
+								sesionIniciada = false;
 							}
 						}
 					}
 					loginSAT.Dispose();
 					//inicia session, primera validación
-					if (!flag && m_Attempt == 3) {
+					if (!sesionIniciada && m_Attempt == 3) {
 						throw new Exception("No se pudo iniciar sesión en SAT");
 					}
-					if (flag) {
+					if (sesionIniciada) {
 						flag_intento = false;//sale del while
 					}
 				}
