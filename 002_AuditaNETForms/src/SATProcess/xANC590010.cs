@@ -70,14 +70,14 @@ namespace AuditaNET.Forms.SATProcess
             CLS_GeneralConfig_BAL balGeneral = new CLS_GeneralConfig_BAL();
             CLS_SATProcess.GeneralConfig = balGeneral.GetGeneralConfigInfo();
 
-            Boolean flag = true;
+            Boolean configuracionValida = true;
             if (CLS_SATProcess.GeneralConfig == null)
-                flag = false;
+                configuracionValida = false;
             else if (CLS_SATProcess.GeneralConfig.Id <= 0)
-                flag = false;
+                configuracionValida = false;
             else if (String.IsNullOrEmpty(CLS_SATProcess.GeneralConfig.ContrasenaSAT))
-                flag = false;
-            if (!flag)
+                configuracionValida = false;
+            if (!configuracionValida)
             {
                 MessageBox.Show("Falta guardar la configuración general", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 Close();
@@ -379,13 +379,13 @@ namespace AuditaNET.Forms.SATProcess
         /// </summary>
         private void xANC210015_FormClosing(object sender, FormClosingEventArgs e)
         {
-            Boolean flag = false;
+            Boolean puedeCerrar = false;
             if (CLS_SATProcess.CurrentStep == CLS_SATProcess.SATStep.Quiet ||
                 CLS_SATProcess.CurrentStep == CLS_SATProcess.SATStep.SearchFinished ||
                 CLS_SATProcess.CurrentStep == CLS_SATProcess.SATStep.SearchFailed ||
                 CLS_SATProcess.CurrentStep == CLS_SATProcess.SATStep.OnlyRefresh)
-                flag = true;
-            if (!flag)
+                puedeCerrar = true;
+            if (!puedeCerrar)
             {
                 MessageBox.Show("No puede detener el proceso en este momento. [En ejecución]", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
                 e.Cancel = true;
