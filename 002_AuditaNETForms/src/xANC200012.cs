@@ -321,7 +321,7 @@ namespace AuditaNET.Forms {
                         this.initialDate = new DateTime(this.registrosSeleciconados[this.currentDay].Año, this.registrosSeleciconados[this.currentDay].Mes, this.registrosSeleciconados[this.currentDay].Dia);
                         DateTime finalDate = initialDate.AddDays(1);
                         DateTime endOfDay = finalDate.AddSeconds(-1);
-                        bool flag = false;
+                        bool diaTerminado = false;
                         CLS_SATBot bot = new CLS_SATBot();
                         string uuid = "";
                         bool cancelDownload = false;
@@ -411,7 +411,7 @@ namespace AuditaNET.Forms {
                                         NoDescargados = new List<DateTime>();
                                     }
                                     NoDescargados.Add(initialDate);
-                                    flag = true;
+                                    diaTerminado = true;
                                 }
 
                                 if (ResultadosSAT.Rows.Count > 0) {
@@ -453,12 +453,12 @@ namespace AuditaNET.Forms {
                                         initialDate = date;
                                     }
                                     else {
-                                        flag = true;
+                                        diaTerminado = true;
                                     }
 
                                 }
                             }
-                            if (flag) {
+                            if (diaTerminado) {
                                 break;
                             }
                             // The day is done when the start has moved to within one second of
@@ -521,7 +521,7 @@ namespace AuditaNET.Forms {
                         // the received form limits the search to one calendar day.
                         DateTime finalDate = this.initialDate.AddDays(1);
                         finalDate = finalDate.AddSeconds(-1);
-                        bool flag = false;
+                        bool diaTerminado = false;
                         CLS_SATBot bot = new CLS_SATBot();
                         string uuid = "";
                         bool cancelDownload = false;
@@ -594,7 +594,7 @@ namespace AuditaNET.Forms {
                                         NoDescargados = new List<DateTime>();
                                     }
                                     NoDescargados.Add(initialDate);
-                                    flag = true;
+                                    diaTerminado = true;
                                 }
 
                                 if (ResultadosSAT.Rows.Count > 0) {
@@ -627,12 +627,12 @@ namespace AuditaNET.Forms {
                                         initialDate = date;
                                     }
                                     else {
-                                        flag = true;
+                                        diaTerminado = true;
                                     }
 
                                 }
                             }
-                            if (flag) {
+                            if (diaTerminado) {
                                 break;
                             }
                             TimeSpan delta2 = endOfDay - initialDate;
@@ -785,7 +785,7 @@ namespace AuditaNET.Forms {
                     this.splashScreenManager1.SetWaitFormCaption(string.Format("Importando {0}...", FechaDeDescarga));
                     this.splashScreenManager1.SetWaitFormDescription("");
 
-                    int num = 1;
+                    int archivoActual = 1;
                     CLS_Bitacora_BAL bitacoraBal = new CLS_Bitacora_BAL();
                     CLS_BitacoraInfo bitacora = new CLS_BitacoraInfo();
                     DirectoryInfo info = new DirectoryInfo(folder);
@@ -816,7 +816,7 @@ namespace AuditaNET.Forms {
                         row = TablaResultados.Select(String.Format("UUID = '{0}'", fileInfo.Name.Substring(0, fileInfo.Name.IndexOf('.'))), "", DataViewRowState.CurrentRows);
 
                         try {
-                            this.splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", num, files.Length));
+                            this.splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", archivoActual, files.Length));
                             Application.DoEvents();
                             CLS_gMaestraInfo comprobante = new CLS_gMaestraInfo();
                             comprobante = CLS_SATBot.GetgMaestraInfoFromData(comprobante, row[0], this.generalConfig, this.CompanyInfo);
@@ -845,7 +845,7 @@ namespace AuditaNET.Forms {
                             bitacora.FechaDeEvento = DateTime.Now;
                             bitacora.Usuario = LORVAVEX.EVRERA.GLOBAL.gUsuario.Login;
                             bitacora.Evento = "Importación";
-                            num++;
+                            archivoActual++;
 
                             if (bitacora != null) {
                                 bitacoraBal.Save(bitacora);
