@@ -362,10 +362,10 @@ namespace AuditaNET.Forms
                 List<StringBuilder> ListaUUIDs = new List<StringBuilder>();
                 List<StringBuilder> ListaUUIDs_33 = new List<StringBuilder>();
 
-                StringBuilder str = new StringBuilder();
-                StringBuilder str33 = new StringBuilder();
-                bool flag = true;
-                bool flag33 = true;
+                StringBuilder bloqueUUIDs = new StringBuilder();
+                StringBuilder bloqueUUIDs33 = new StringBuilder();
+                bool inicioBloque = true;
+                bool inicioBloque33 = true;
 
                 int ilocal = 0;
                 int ilocal33 = 0;
@@ -379,31 +379,31 @@ namespace AuditaNET.Forms
                     {
                         if (ilocal == 0)
                         {
-                            str = new StringBuilder();
+                            bloqueUUIDs = new StringBuilder();
                         }
 
-                        // flag is true at the start of each chunk, so the first UUID in a chunk
+                        // inicioBloque is true at the start of each chunk, so the first UUID in a chunk
                         // gets no leading comma.
-                        if (!flag)
+                        if (!inicioBloque)
                         {
-                            str.Append(String.Format(",'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
+                            bloqueUUIDs.Append(String.Format(",'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
                         }
                         else
                         {
-                            str.Append(String.Format("'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
-                            flag = false;
+                            bloqueUUIDs.Append(String.Format("'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
+                            inicioBloque = false;
                         }
 
                         // También se enviarán por partes en caso de existir practicamente al menos una factura.
                         ilocal = ilocal + 1;
-                        // When the chunk is full it is stored, and the counter and flag are reset.
+                        // When the chunk is full it is stored, and the counter and inicioBloque are reset.
                         // The next UUID then starts a new StringBuilder because ilocal is zero
                         // again.
                         if (ilocal == 10000)
                         {
-                            ListaUUIDs.Add(str);
+                            ListaUUIDs.Add(bloqueUUIDs);
                             ilocal = 0;
-                            flag = true;
+                            inicioBloque = true;
                         }
 
 
@@ -413,26 +413,26 @@ namespace AuditaNET.Forms
                         {
                             if (ilocal33 == 0)
                             {
-                                str33 = new StringBuilder();
+                                bloqueUUIDs33 = new StringBuilder();
                             }
 
-                            if (!flag33)
+                            if (!inicioBloque33)
                             {
-                                str33.Append(String.Format(",'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
+                                bloqueUUIDs33.Append(String.Format(",'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
                             }
                             else
                             {
-                                str33.Append(String.Format("'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
-                                flag33 = false;
+                                bloqueUUIDs33.Append(String.Format("'{0}'", dtMaestra.Rows[i]["uuid"].ToString()));
+                                inicioBloque33 = false;
                             }
 
                             // También se enviarán por partes en caso de existir practicamente al menos una factura.
                             ilocal33 = ilocal33 + 1;
                             if (ilocal33 == 10000)
                             {
-                                ListaUUIDs_33.Add(str33);
+                                ListaUUIDs_33.Add(bloqueUUIDs33);
                                 ilocal33 = 0;
-                                flag33= true;
+                                inicioBloque33= true;
                             }
                         }
                     }
@@ -442,12 +442,12 @@ namespace AuditaNET.Forms
                 // and no batch query is sent.
                 if (ilocal > 0)
                 {
-                    ListaUUIDs.Add(str);
+                    ListaUUIDs.Add(bloqueUUIDs);
                 }
 
                 if (ilocal33 > 0)
                 {
-                    ListaUUIDs_33.Add(str33);
+                    ListaUUIDs_33.Add(bloqueUUIDs33);
                 }
 
                 CallBack.FireEvent(new CLS_BackgroundResponseInfo
