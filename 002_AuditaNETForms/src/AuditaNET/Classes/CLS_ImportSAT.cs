@@ -241,10 +241,10 @@ namespace AuditaNET.Classes
 				CLS_gMaestraSAT_BAL cls_gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
 				foreach (DataRow dataRow in rows)
 				{
-					// The UUID is placed straight into the filter expression, and array[0] is used
+					// The UUID is placed straight into the filter expression, and filasResultado[0] is used
 					// without a length check, so each UUID in rows must already have a row in
 					// TablaResultados.
-					DataRow[] array = TablaResultados.Select(string.Format("UUID = '{0}'", dataRow["UUID"]), "", DataViewRowState.CurrentRows);
+					DataRow[] filasResultado = TablaResultados.Select(string.Format("UUID = '{0}'", dataRow["UUID"]), "", DataViewRowState.CurrentRows);
 					// An invoice already stored is only marked cancelled; its other fields are
 					// left as saved.
 					if (cls_gMaestraSAT_BAL.ExistComprobante(dataRow["UUID"].ToString()))
@@ -256,7 +256,7 @@ namespace AuditaNET.Classes
 						{
 							TablaResultados.Columns.Add("Importado", typeof(bool));
 						}
-						array[0]["Importado"] = true;
+						filasResultado[0]["Importado"] = true;
 					}
 					else
 					{
@@ -295,8 +295,8 @@ namespace AuditaNET.Classes
 						{
 							TablaResultados.Columns.Add("Resultado", typeof(string));
 						}
-						array[0]["Importado"] = true;
-						array[0]["Resultado"] = "OK";
+						filasResultado[0]["Importado"] = true;
+						filasResultado[0]["Resultado"] = "OK";
 					}
 				}
 			}
@@ -389,7 +389,7 @@ namespace AuditaNET.Classes
 					}
 					splashScreenManager1.SetWaitFormCaption(string.Format("Importando {0}...", FechaDeDescarga));
 					splashScreenManager1.SetWaitFormDescription("");
-					int num = 1;
+					int archivoActual = 1;
 					CLS_Bitacora_BAL cls_Bitacora_BAL = new CLS_Bitacora_BAL();
 					CLS_BitacoraInfo cls_BitacoraInfo = new CLS_BitacoraInfo();
 					DirectoryInfo directoryInfo = new DirectoryInfo(folder);
@@ -416,20 +416,20 @@ namespace AuditaNET.Classes
 					foreach (FileInfo fileInfo in files)
 					{
 						// The file's base name up to the first dot is used as the UUID to find its
-						// row in TablaResultados; a file with no matching row leaves array empty,
-						// so array[0] below throws and the file is recorded as a failure in the
+						// row in TablaResultados; a file with no matching row leaves filasResultado empty,
+						// so filasResultado[0] below throws and the file is recorded as a failure in the
 						// catch.
-						DataRow[] array = TablaResultados.Select(string.Format("UUID = '{0}'", fileInfo.Name.Substring(0, fileInfo.Name.IndexOf('.'))), "", DataViewRowState.CurrentRows);
+						DataRow[] filasResultado = TablaResultados.Select(string.Format("UUID = '{0}'", fileInfo.Name.Substring(0, fileInfo.Name.IndexOf('.'))), "", DataViewRowState.CurrentRows);
 						try
 						{
-							splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", num, files.Length));
+							splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", archivoActual, files.Length));
 							Application.DoEvents();
 							CLS_gMaestraInfo cls_gMaestraInfo = new CLS_gMaestraInfo();
-							cls_gMaestraInfo = CLS_SATBot.GetgMaestraInfoFromData(cls_gMaestraInfo, array[0], generalConfig, CompanyInfo);
+							cls_gMaestraInfo = CLS_SATBot.GetgMaestraInfoFromData(cls_gMaestraInfo, filasResultado[0], generalConfig, CompanyInfo);
 							// ImportComprobante may replace both the invoice and the log entry
 							// through the ref arguments, so the log fields are set after this
 							// call.
-							cls_gMaestraSAT_BAL.ImportComprobante(ref cls_gMaestraInfo, ref cls_BitacoraInfo, CompanyInfo, fileInfo, array[0]);
+							cls_gMaestraSAT_BAL.ImportComprobante(ref cls_gMaestraInfo, ref cls_BitacoraInfo, CompanyInfo, fileInfo, filasResultado[0]);
 							CLS_AdditionalComponentsBAL cls_AdditionalComponentsBAL = new CLS_AdditionalComponentsBAL();
 							// A failure filling the secondary books is appended to the row's
 							// Resultado and does not stop the invoice itself from counting as
@@ -440,9 +440,9 @@ namespace AuditaNET.Classes
 							}
 							catch (Exception ex)
 							{
-								if (array != null && array.Length != 0)
+								if (filasResultado != null && filasResultado.Length != 0)
 								{
-									array[0]["Resultado"] = string.Format("{0} - {1}", array[0]["Resultado"], ex.Message);
+									filasResultado[0]["Resultado"] = string.Format("{0} - {1}", filasResultado[0]["Resultado"], ex.Message);
 								}
 							}
 							cls_BitacoraInfo.FileName = fileInfo.Name;
@@ -453,7 +453,7 @@ namespace AuditaNET.Classes
 							cls_BitacoraInfo.FechaDeEvento = DateTime.Now;
 							cls_BitacoraInfo.Usuario = gUsuario.Login;
 							cls_BitacoraInfo.Evento = "Importación";
-							num++;
+							archivoActual++;
 							// The same log object is reused for every file, so a Message set by an
 							// earlier failure stays on later entries unless ImportComprobante
 							// replaces it.
@@ -461,10 +461,10 @@ namespace AuditaNET.Classes
 							{
 								cls_Bitacora_BAL.Save(cls_BitacoraInfo);
 							}
-							if (array != null && array.Length != 0)
+							if (filasResultado != null && filasResultado.Length != 0)
 							{
-								array[0]["Importado"] = true;
-								array[0]["Resultado"] = string.Format("{0} - {1}", array[0]["Resultado"], "OK");
+								filasResultado[0]["Importado"] = true;
+								filasResultado[0]["Resultado"] = string.Format("{0} - {1}", filasResultado[0]["Resultado"], "OK");
 								// totalComprobantes counts only files that reached this point and
 								// had a matching row; failed files are not counted.
 								totalComprobantes++;
@@ -472,10 +472,10 @@ namespace AuditaNET.Classes
 						}
 						catch (Exception ex2)
 						{
-							if (array != null && array.Length != 0)
+							if (filasResultado != null && filasResultado.Length != 0)
 							{
-								array[0]["Importado"] = false;
-								array[0]["Resultado"] = ex2.Message;
+								filasResultado[0]["Importado"] = false;
+								filasResultado[0]["Resultado"] = ex2.Message;
 							}
 							if (cls_BitacoraInfo != null)
 							{
