@@ -282,11 +282,11 @@ namespace AuditaNET.Forms
                 // pag is the zero-based position of the global page inside that project's list.
                 // With lists "1,2,3," and "4,5,", page 4 gives pag 0 in the second project. If the
                 // page is never found, pag stays 0.
-                string[] array = request[0].NumPaginas.Split(',');
+                string[] paginasProyecto = request[0].NumPaginas.Split(',');
                 int pag = 0;
-                for (int i = 0; i < array.Length; i++)
+                for (int i = 0; i < paginasProyecto.Length; i++)
                 {
-                    if (array[i] == pagina.ToString())
+                    if (paginasProyecto[i] == pagina.ToString())
                     {
                         pag = i;
                         break;
