@@ -304,16 +304,16 @@ namespace AuditaNET.Forms.SATWSProcess
                 string column2 = tipo == 0 ? "BDE" : "BDR";
 
                 // Recuperando Arreglo
-                DataRow[] array = ((DataView)bandedGridView1.DataSource).ToTable().Select(string.Format("{0} is null or {1} <> {0}", column2, column), "Fecha");
+                DataRow[] filasPendientes = ((DataView)bandedGridView1.DataSource).ToTable().Select(string.Format("{0} is null or {1} <> {0}", column2, column), "Fecha");
                 int iMaxSolicitud = (int)ComprobantesspinEdit.Value;
 
                 // Generando nuevos Rangos
                 List<DateTime[]> dateRanges = new List<DateTime[]>();
-                if (array.Length > 0)
+                if (filasPendientes.Length > 0)
                 {
                     int i = 0;
                     DateTime dI = DateTime.MinValue, dF = DateTime.MinValue, dTemp1 = DateTime.MinValue, dEvaluar = DateTime.MinValue;
-                    foreach (DataRow row in array)
+                    foreach (DataRow row in filasPendientes)
                     {
                         dEvaluar = Convert.ToDateTime(row["Fecha"]);
                         dI = (dI == DateTime.MinValue) ? dEvaluar : dI;
@@ -344,7 +344,7 @@ namespace AuditaNET.Forms.SATWSProcess
                     // Any range still open after the loop ends at the last selected day.
                     if (dI != DateTime.MinValue)
                     {
-                        dF = Convert.ToDateTime(array.Last()["Fecha"]);
+                        dF = Convert.ToDateTime(filasPendientes.Last()["Fecha"]);
                         dateRanges.Add(new DateTime[] { dI, dF });
                     }
 
