@@ -81,15 +81,15 @@ namespace AuditaNET.Forms.SATWSProcess
                 using (StreamReader readerArchivo = new StreamReader(path))
                 {
                 DataRow row;
-                string text = string.Empty;
+                string linea = string.Empty;
                 string[] registro;
                 int total = 1;
                 // The first line is a header and is skipped.
                 readerArchivo.ReadLine();
 
-                while ((text = readerArchivo.ReadLine()) != null)
+                while ((linea = readerArchivo.ReadLine()) != null)
                 {
-                    registro = text.Split('~');
+                    registro = linea.Split('~');
                     // Only lines with exactly 12 '~'-separated fields become rows. Shorter or
                     // longer lines are dropped without notice.
                     if (registro.Length == 12)
