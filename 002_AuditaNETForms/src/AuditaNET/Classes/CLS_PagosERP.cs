@@ -2084,8 +2084,7 @@ namespace AuditaNET.Classes
                 var wbook = Factory.GetWorkbook(FileName);
                 // NoColumnHeaders keeps the first sheet row as data, so every row goes through the
                 // same validation.
-                var ds = wbook.GetDataSet(GetDataFlags.NoColumnHeaders);
-                return ds;
+                return wbook.GetDataSet(GetDataFlags.NoColumnHeaders);
             }
             catch (Exception exc)
             {
