@@ -51,9 +51,7 @@ namespace AuditaNET.Forms.SATProcess
         System.Data.DataTable GetMetadatos(DateTime time)
         {
             string query = "select *  from dbmetadatos M where (Convert(date,M.FechaEmision)) between '" + time.ToString("yyyy/MM/dd") + "' and '" + time.ToString("yyyy/MM/dd") + "' order by UUID";
-            DataTable dt = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(query, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
-
-            return dt;
+            return LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(query, LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString);
         }
 
         private void MessageToSplash(string _caption, string _description)
