@@ -571,14 +571,12 @@ namespace AuditaNET.Forms.SATWSProcess
 
                 CLS_SATWS_Peticiones satWS = new CLS_SATWS_Peticiones(cert.FullNamePFX, cert.PasswordPfx, "");
 
-                var result = satWS.SendRequestWSSATNew(
+                return satWS.SendRequestWSSATNew(
                     SATWSSolicitudInfo,
                     ConnectorSATCore.Requester.TipoDescargaMasivaTerceros.CFDI,
                     CLS_SATWS_Peticiones.Estado_Comprobante.Vigente,
                     CLS_SATWS_Peticiones.Complemento.Todos,
                     UUID);
-
-                return result;
             }
             catch (Exception ex)
             {
