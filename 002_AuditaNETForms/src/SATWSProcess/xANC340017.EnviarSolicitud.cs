@@ -176,8 +176,7 @@ namespace AuditaNET.Forms.SATWSProcess
 
                 }
 
-                string objResult = Peticion_BAL.SendRequestWSSATNew(SATWSSolicitudInfo, ConnectorSATCore.Requester.TipoDescargaMasivaTerceros.CFDI, Estado_Comprobante, CFDIComplemento, null);
-                return objResult;
+                return Peticion_BAL.SendRequestWSSATNew(SATWSSolicitudInfo, ConnectorSATCore.Requester.TipoDescargaMasivaTerceros.CFDI, Estado_Comprobante, CFDIComplemento, null);
             }
             catch (Exception x)
             {
