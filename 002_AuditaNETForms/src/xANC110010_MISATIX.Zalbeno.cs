@@ -136,8 +136,7 @@ namespace AuditaNET.Forms
                 if (prj != null)
                 {
                     LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 _Config = new LORVAVEX.EVRERA.BusinessLayer.CLS_Config99();
-                    System.String _cadenaSystem = cProy.GetConnectionStringsObject(prj).SystemConnectionString;
-                    return _cadenaSystem;
+                    return cProy.GetConnectionStringsObject(prj).SystemConnectionString;
                 }
                 else
                 {
@@ -169,8 +168,7 @@ namespace AuditaNET.Forms
                 if (prj != null)
                 {
                     LORVAVEX.EVRERA.BusinessLayer.CLS_Config99 _Config = new LORVAVEX.EVRERA.BusinessLayer.CLS_Config99();
-                    System.String DbZalbeno = cProy.GetConnectionStringsObject(prj).DbSystem;
-                    return DbZalbeno;
+                    return cProy.GetConnectionStringsObject(prj).DbSystem;
                 }
                 else
                 {
