@@ -396,8 +396,7 @@ namespace AuditaNET.Forms
         /// </summary>
         private string GetNameLayout(string Origen)
         {
-            var nl = CLS_xtraGridControl.GetLayoutName(Name, string.Format("{0}_{1}", (int)CurrentSatellite_MISATIX, Origen));
-            return nl;
+            return CLS_xtraGridControl.GetLayoutName(Name, string.Format("{0}_{1}", (int)CurrentSatellite_MISATIX, Origen));
         }
         private string GetPathFileLayout(string Origen)
         {
