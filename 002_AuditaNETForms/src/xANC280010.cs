@@ -1553,8 +1553,7 @@ namespace AuditaNET.Forms
                 if (proyecto != null)
                 {
                     new CLS_Config99();
-                    var connectionString = oProject.GetConnectionStringsObject(proyecto).SystemConnectionString;
-                    return connectionString;
+                    return oProject.GetConnectionStringsObject(proyecto).SystemConnectionString;
                 }
                 else
                 {
