@@ -79,8 +79,8 @@ namespace AuditaNET.Forms
         {
             // Loading the values happens only inside the null check. The enum combo boxes are
             // always filled; with no stored configuration only the defaults further down are applied.
-            CLS_GeneralConfig_BAL obj = new CLS_GeneralConfig_BAL();
-            this.generalConfig = obj.GetGeneralConfigInfo();
+            CLS_GeneralConfig_BAL generalConfigBAL = new CLS_GeneralConfig_BAL();
+            this.generalConfig = generalConfigBAL.GetGeneralConfigInfo();
             if (this.generalConfig != null)
             {
                 ContrasenaSATtextEdit.Text = this.generalConfig.ContrasenaSAT;
@@ -227,14 +227,14 @@ namespace AuditaNET.Forms
                             this.splashScreenManager1.ShowWaitForm();
                         this.splashScreenManager1.SetWaitFormCaption("Espere un momento por favor...");
                         this.splashScreenManager1.SetWaitFormDescription("Actualizando información de comprobantes.");
-                        CLS_gMaestraSAT_BAL obj = new CLS_gMaestraSAT_BAL();
-                        List<CLS_gMaestraInfo> lst = obj.GetEntityObjects();
+                        CLS_gMaestraSAT_BAL maestraBAL = new CLS_gMaestraSAT_BAL();
+                        List<CLS_gMaestraInfo> lst = maestraBAL.GetEntityObjects();
                         // Every record returned is rewritten with the new date type, one call per
                         // record. A null or empty list does nothing.
                         if (lst != null && lst.Count > 0)
                             foreach (var map in lst)
                             {
-                                obj.ChangeDatetype(map, this.TipoFechaComboBoxEdit.SelectedItem.ToString());
+                                maestraBAL.ChangeDatetype(map, this.TipoFechaComboBoxEdit.SelectedItem.ToString());
                             }
 
                     }
@@ -341,7 +341,7 @@ namespace AuditaNET.Forms
                     }
 
                     SetProgramMessage("Guardando Información");
-                    CLS_GeneralConfig_BAL obj = new CLS_GeneralConfig_BAL();
+                    CLS_GeneralConfig_BAL generalConfigBAL = new CLS_GeneralConfig_BAL();
                     if (this.generalConfig == null)
                         this.generalConfig = new CLS_GeneralConfig_Info();
                     // The confirmation appears only when a date type was already stored and the
@@ -407,7 +407,7 @@ namespace AuditaNET.Forms
 
                     // The log entry is written only after Save returns. If logging then fails, the
                     // configuration is already stored, but the error is still shown.
-                    obj.Save(this.generalConfig);
+                    generalConfigBAL.Save(this.generalConfig);
 
                     CLS_Bitacora bObj = new CLS_Bitacora();
                     bObj.PushBitacora(GLOBAL.gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.User, string.Format("Usuario: {0} modificó la configuración General de AuditaNet.", GLOBAL.gUsuario.Iniciales));
