@@ -1013,13 +1013,13 @@ namespace AuditaNET.Forms
 
                                         XmlDocument _doc = new XmlDocument();
 
-                                        string str = _gInfo.XML.Trim();
+                                        string xmlText = _gInfo.XML.Trim();
                                         // Whitespace between tags is removed before saving. Files
                                         // are named by UUID, so the same UUID overwrites its file.
-                                        str = Regex.Replace(str, @">\s+<", "><");
+                                        xmlText = Regex.Replace(xmlText, @">\s+<", "><");
 
                                         StreamWriter _streamWriter = new StreamWriter(Path.Combine(folderBrowserDialog.SelectedPath, string.Format("{0}.xml", _gInfo.uuid)));
-                                        _streamWriter.Write(str);
+                                        _streamWriter.Write(xmlText);
                                         _streamWriter.Close();
 
                                         CLS_Bitacora_BAL.pushBitacoraSAT("Descargas de XML", string.Format("{0}-{1}.xml", _gInfo.Serie, _gInfo.Folio), "", 0, "Descarga OK", _gInfo.Origen, "");
