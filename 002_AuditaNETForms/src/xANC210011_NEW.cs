@@ -1013,7 +1013,7 @@ namespace AuditaNET.Forms
                     }
                     this.splashScreenManager1.SetWaitFormCaption(String.Format("Importando {0}...", this.FechaDeDescarga));
                     this.splashScreenManager1.SetWaitFormDescription("");
-                    Int32 num = 1;
+                    Int32 archivoActual = 1;
                     var bitacora_bal = new CLS_Bitacora_BAL();
                     var bitacora_info = new CLS_BitacoraInfo();
                     DirectoryInfo directoryInfo = new DirectoryInfo(folder);
@@ -1045,7 +1045,7 @@ namespace AuditaNET.Forms
                         var rows = this.TablaResultados.Select(string.Format("UUID = '{0}'", fi.Name.Substring(0, fi.Name.IndexOf('.'))), "", DataViewRowState.CurrentRows);
                         try
                         {
-                            this.splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", num, files.Length));
+                            this.splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", archivoActual, files.Length));
                             Application.DoEvents();
                             CLS_gMaestraInfo cLS_gMaestraInfo = new CLS_gMaestraInfo();
                             cLS_gMaestraInfo = CLS_SATBot.GetgMaestraInfoFromData(cLS_gMaestraInfo, rows[0], generalConfig, CompanyInfo);
@@ -1072,7 +1072,7 @@ namespace AuditaNET.Forms
                             bitacora_info.FechaDeEvento = DateTime.Now;
                             bitacora_info.Usuario = gUsuario.Login;
                             bitacora_info.Evento = "Importación";
-                            num++;
+                            archivoActual++;
                             if (bitacora_info != null)
                             {
                                 bitacora_bal.Save(bitacora_info);
