@@ -1235,10 +1235,10 @@ namespace AuditaNET.Forms.SATWSProcess
 			LastHndSolicitud = -1;
 			LoadData();
 			CLS_ResultSATProcess_BAL.sendEmail("", cLS_SolicitudInfo, ImportBAL.dtImported, bPrivateMail: false);
-			string text = "¿Desea verificar la existencia de comprobantes cancelados?";
+			string pregunta = "¿Desea verificar la existencia de comprobantes cancelados?";
 			if (!AutoStart)
 			{
-				if (MessageBox.Show(text, "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
+				if (MessageBox.Show(pregunta, "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
 				{
 					VerificarCancelados(cLS_SolicitudInfo);
 				}
