@@ -306,10 +306,10 @@ namespace CFDLib
             {
                 if (SendToMinetra)
                 {
-                    if (servicio == null)
-                        servicio = new FacturakCFDIService.Service();
+                    if (ap == null)
+                        ap = new FacturakCFDIService.Service();
 
-                    strMsg = servicio.PuedeTimbrar(comprobante.Emisor.Rfc, comprobante.Serie, comprobante.Folio.ToString());
+                    strMsg = ap.PuedeTimbrar(comprobante.Emisor.Rfc, comprobante.Serie, comprobante.Folio.ToString());
                 }
             }
             catch
@@ -330,8 +330,8 @@ namespace CFDLib
 
             try
             {
-                if (servicio == null)
-                    servicio = new FacturakCFDIService.Service();
+                if (ap == null)
+                    ap = new FacturakCFDIService.Service();
 
                 CLS_CFDIInfo CFDIInfo = new CLS_CFDIInfo()
                 {
@@ -353,7 +353,7 @@ namespace CFDLib
                     UUID = CFD.TimbreFiscalDigital.UUID
                 };
 
-                result = servicio.RegisterCFDI(CFDIInfo);
+                result = ap.RegisterCFDI(CFDIInfo);
             }
             catch (Exception)
             {
@@ -625,10 +625,10 @@ namespace CFDLib
             {
                 if (SendToMinetra)
                 {
-                    if (servicio == null)
-                        servicio = new FacturakCFDIService.Service();
+                    if (ap == null)
+                        ap = new FacturakCFDIService.Service();
 
-                    strMsg = servicio.PuedeTimbrar(Comprobante.Emisor.RFCEmisor, Comprobante.Retenciones.Serie, Comprobante.Retenciones.FolioInt);
+                    strMsg = ap.PuedeTimbrar(Comprobante.Emisor.RFCEmisor, Comprobante.Retenciones.Serie, Comprobante.Retenciones.FolioInt);
                 }
             }
             catch
@@ -649,8 +649,8 @@ namespace CFDLib
 
             try
             {
-                if (servicio == null)
-                    servicio = new FacturakCFDIService.Service();
+                if (ap == null)
+                    ap = new FacturakCFDIService.Service();
 
                 CLS_CFDIInfo CFDIInfo = new CLS_CFDIInfo()
                 {
@@ -668,7 +668,7 @@ namespace CFDLib
                     UUID = CFD.TimbreFiscalDigital.UUID
                 };
 
-                result = servicio.RegisterCFDI(CFDIInfo);
+                result = ap.RegisterCFDI(CFDIInfo);
             }
             catch (Exception)
             {
