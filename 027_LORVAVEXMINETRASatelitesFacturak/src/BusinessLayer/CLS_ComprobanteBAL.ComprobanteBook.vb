@@ -153,9 +153,9 @@ Partial Public Class CLS_ComprobanteBAL
             ' Covers the current year and the next one, so the next year's monthly books already
             ' exist before the year changes.
             Dim i As Integer = Now.Year
-            Dim LastYear As Integer = Now.Year + 1
+            Dim NextYear As Integer = Now.Year + 1
 
-            While i <= LastYear
+            While i <= NextYear
 
                 ' CheckIfBookExists is False when any one of the 14 books is missing.
                 ' CreateComprobanteBook then checks each book and creates only the missing ones.
