@@ -81,8 +81,7 @@ namespace CFDLib
 				}
 				// This is the same split as SubTotal: payments keep the decimal's own scale, and
 				// everything else uses the CantidadDecimales format.
-				bool flag = comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null;
-				if (flag)
+				if (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null)
 				{
 					num = comprobante.Total;
 					this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
@@ -95,23 +94,19 @@ namespace CFDLib
 				this.AgregaMensaje(comprobante.TipoDeComprobante);
 				// MetodoPago follows exactly the same exclusion as FormaPago, so the two fields
 				// appear or disappear together for those invoice types.
-				bool flag2 = !string.IsNullOrEmpty(comprobante.MetodoPago) && string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && string.Compare(comprobante.TipoDeComprobante, h.a(1650491483), true) != 0;
-				if (flag2)
+				if (!string.IsNullOrEmpty(comprobante.MetodoPago) && string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && string.Compare(comprobante.TipoDeComprobante, h.a(1650491483), true) != 0)
 				{
 					this.AgregaMensaje(comprobante.MetodoPago);
 				}
 				this.AgregaMensaje(comprobante.LugarExpedicion);
-				bool flag3 = comprobante.Confirmacion != null;
-				if (flag3)
+				if (comprobante.Confirmacion != null)
 				{
 					this.AgregaMensaje(comprobante.Confirmacion);
 				}
-				bool flag4 = comprobante.CfdiRelacionados != null;
-				if (flag4)
+				if (comprobante.CfdiRelacionados != null)
 				{
 					this.AgregaMensaje(comprobante.CfdiRelacionados.TipoRelacion);
-					bool flag5 = comprobante.CfdiRelacionados.CfdiRelacionado != null && comprobante.CfdiRelacionados.CfdiRelacionado.Count > 0;
-					if (flag5)
+					if (comprobante.CfdiRelacionados.CfdiRelacionado != null && comprobante.CfdiRelacionados.CfdiRelacionado.Count > 0)
 					{
 						foreach (CFDLib.Entities.Cfd33.CfdiRelacionado item in comprobante.CfdiRelacionados.CfdiRelacionado)
 						{
@@ -120,25 +115,21 @@ namespace CFDLib
 					}
 				}
 				this.AgregaMensaje(comprobante.Emisor.Rfc);
-				bool flag6 = comprobante.Emisor.Nombre != null;
-				if (flag6)
+				if (comprobante.Emisor.Nombre != null)
 				{
 					this.AgregaMensaje(comprobante.Emisor.Nombre);
 				}
 				this.AgregaMensaje(comprobante.Emisor.RegimenFiscal);
 				this.AgregaMensaje(comprobante.Receptor.Rfc);
-				bool flag7 = comprobante.Receptor.Nombre != null;
-				if (flag7)
+				if (comprobante.Receptor.Nombre != null)
 				{
 					this.AgregaMensaje(comprobante.Receptor.Nombre);
 				}
-				bool flag8 = comprobante.Receptor.ResidenciaFiscal != null;
-				if (flag8)
+				if (comprobante.Receptor.ResidenciaFiscal != null)
 				{
 					this.AgregaMensaje(comprobante.Receptor.ResidenciaFiscal);
 				}
-				bool flag9 = comprobante.Receptor.NumRegIdTrib != null;
-				if (flag9)
+				if (comprobante.Receptor.NumRegIdTrib != null)
 				{
 					this.AgregaMensaje(comprobante.Receptor.NumRegIdTrib);
 				}
@@ -146,15 +137,13 @@ namespace CFDLib
 				foreach (CFDLib.Entities.Cfd33.Concepto concepto in comprobante.Conceptos.Concepto)
 				{
 					this.AgregaMensaje(concepto.ClaveProdServ);
-					bool flag10 = concepto.NoIdentificacion != null;
-					if (flag10)
+					if (concepto.NoIdentificacion != null)
 					{
 						this.AgregaMensaje(concepto.NoIdentificacion);
 					}
 					// Cantidad is unformatted when either payments or payroll is present. Compare
 					// with Importe below, which stays unformatted only for payments.
-					bool flag11 = comprobante.Complemento != null && (comprobante.Complemento.RecepcionPagos != null || comprobante.Complemento.NominaEntity12 != null);
-					if (flag11)
+					if (comprobante.Complemento != null && (comprobante.Complemento.RecepcionPagos != null || comprobante.Complemento.NominaEntity12 != null))
 					{
 						num = concepto.Cantidad;
 						this.AgregaMensaje(num.ToString());
@@ -165,15 +154,13 @@ namespace CFDLib
 						this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 					}
 					this.AgregaMensaje(concepto.ClaveUnidad);
-					bool flag12 = concepto.Unidad != null;
-					if (flag12)
+					if (concepto.Unidad != null)
 					{
 						this.AgregaMensaje(concepto.Unidad);
 					}
 					this.AgregaMensaje(concepto.Descripcion);
 					// ValorUnitario follows the same payments-or-payroll rule as Cantidad.
-					bool flag13 = comprobante.Complemento != null && (comprobante.Complemento.RecepcionPagos != null || comprobante.Complemento.NominaEntity12 != null);
-					if (flag13)
+					if (comprobante.Complemento != null && (comprobante.Complemento.RecepcionPagos != null || comprobante.Complemento.NominaEntity12 != null))
 					{
 						num = concepto.ValorUnitario;
 						this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
@@ -186,8 +173,7 @@ namespace CFDLib
 					// Only the payment supplement leaves Importe unformatted. Payroll invoices
 					// still format Importe with CantidadDecimales even though Cantidad and
 					// ValorUnitario are raw.
-					bool flag14 = comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null;
-					if (flag14)
+					if (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null)
 					{
 						num = concepto.Importe;
 						this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
@@ -207,19 +193,16 @@ namespace CFDLib
 					// Item taxes are skipped entirely for TipoDeComprobante h.a(1650491491), even
 					// if the item carries them. When Traslados or Retenciones is set, its inner
 					// list must be non-null, because Count is read without a check.
-					bool flag15 = string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && concepto.Impuestos != null && ((concepto.Impuestos.Traslados != null && concepto.Impuestos.Traslados.Traslado.Count > 0) || (concepto.Impuestos.Retenciones != null && concepto.Impuestos.Retenciones.Retencion.Count > 0));
-					if (flag15)
+					if (string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && concepto.Impuestos != null && ((concepto.Impuestos.Traslados != null && concepto.Impuestos.Traslados.Traslado.Count > 0) || (concepto.Impuestos.Retenciones != null && concepto.Impuestos.Retenciones.Retencion.Count > 0)))
 					{
-						bool flag16 = concepto.Impuestos.Traslados != null;
-						if (flag16)
+						if (concepto.Impuestos.Traslados != null)
 						{
 							foreach (CFDLib.Entities.Cfd33.Traslado traslado in concepto.Impuestos.Traslados.Traslado)
 							{
 								// Base is written only when it is positive. A transfer with a zero
 								// base contributes only its Impuesto, TipoFactor and any rate or
 								// amount fields.
-								bool flag17 = traslado.Base > 0.0m;
-								if (flag17)
+								if (traslado.Base > 0.0m)
 								{
 									num = traslado.Base;
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -230,8 +213,7 @@ namespace CFDLib
 								// anything other than h.a(1650492127). So only that factor with a
 								// zero rate drops the field. A zero rate under any other factor is
 								// still written.
-								bool flag18 = traslado.TasaOCuota > 0.0m || traslado.TipoFactor != h.a(1650492127);
-								if (flag18)
+								if (traslado.TasaOCuota > 0.0m || traslado.TipoFactor != h.a(1650492127))
 								{
 									num = traslado.TasaOCuota;
 									this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
@@ -239,11 +221,9 @@ namespace CFDLib
 							// Importe is written when it is positive, or when TipoFactor equals
 							// h.a(1650492108) even if Importe is zero. The inner check still
 							// suppresses it whenever TipoFactor equals h.a(1650492127).
-							bool flag19 = traslado.Importe > 0.0m || traslado.TipoFactor == h.a(1650492108);
-								if (flag19)
+								if (traslado.Importe > 0.0m || traslado.TipoFactor == h.a(1650492108))
 								{
-									bool flag20 = traslado.TipoFactor != h.a(1650492127);
-									if (flag20)
+									if (traslado.TipoFactor != h.a(1650492127))
 									{
 										num = traslado.Importe;
 										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -251,8 +231,7 @@ namespace CFDLib
 								}
 							}
 						}
-						bool flag21 = concepto.Impuestos.Retenciones != null;
-						if (flag21)
+						if (concepto.Impuestos.Retenciones != null)
 						{
 							foreach (CFDLib.Entities.Cfd33.Retencion retencion in concepto.Impuestos.Retenciones.Retencion)
 							{
@@ -269,8 +248,7 @@ namespace CFDLib
 							}
 						}
 					}
-					bool flag22 = concepto.InformacionAduanera != null && concepto.InformacionAduanera.Count > 0;
-					if (flag22)
+					if (concepto.InformacionAduanera != null && concepto.InformacionAduanera.Count > 0)
 					{
 						foreach (CFDLib.Entities.Cfd33.InformacionAduanera informacionAduanera in concepto.InformacionAduanera)
 						{
@@ -279,129 +257,104 @@ namespace CFDLib
 							this.AgregaMensaje(informacionAduanera.NumeroPedimento.Replace(h.a(1650515817), h.a(1650513344)));
 						}
 					}
-					bool flag23 = concepto.CuentaPredial != null;
-					if (flag23)
+					if (concepto.CuentaPredial != null)
 					{
 						this.AgregaMensaje(concepto.CuentaPredial.Numero);
 					}
-					bool flag24 = concepto.ComplementoConcepto != null && concepto.ComplementoConcepto.PorCuentadeTerceros != null;
-					if (flag24)
+					if (concepto.ComplementoConcepto != null && concepto.ComplementoConcepto.PorCuentadeTerceros != null)
 					{
 						CFDLib.Entities.Complementos.PagoTerceros.CLS_PorCuentadeTerceros porCuentadeTerceros = concepto.ComplementoConcepto.PorCuentadeTerceros;
-						bool flag25 = !string.IsNullOrEmpty(porCuentadeTerceros.Version);
-						if (flag25)
+						if (!string.IsNullOrEmpty(porCuentadeTerceros.Version))
 						{
 							this.AgregaMensaje(porCuentadeTerceros.Version);
 						}
-						bool flag26 = !string.IsNullOrEmpty(porCuentadeTerceros.RFC);
-						if (flag26)
+						if (!string.IsNullOrEmpty(porCuentadeTerceros.RFC))
 						{
 							this.AgregaMensaje(porCuentadeTerceros.RFC);
 						}
-						bool flag27 = !string.IsNullOrEmpty(porCuentadeTerceros.Nombre);
-						if (flag27)
+						if (!string.IsNullOrEmpty(porCuentadeTerceros.Nombre))
 						{
 							this.AgregaMensaje(porCuentadeTerceros.Nombre);
 						}
-						bool flag28 = porCuentadeTerceros.InformacionFiscalTercero != null;
-						if (flag28)
+						if (porCuentadeTerceros.InformacionFiscalTercero != null)
 						{
-							bool flag29 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Calle);
-							if (flag29)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Calle))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Calle);
 							}
-							bool flag30 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.NoExterior);
-							if (flag30)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.NoExterior))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.NoExterior);
 							}
-							bool flag31 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.NoInterior);
-							if (flag31)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.NoInterior))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.NoInterior);
 							}
-							bool flag32 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Colonia);
-							if (flag32)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Colonia))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Colonia);
 							}
-							bool flag33 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Localidad);
-							if (flag33)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Localidad))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Localidad);
 							}
-							bool flag34 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Referencia);
-							if (flag34)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Referencia))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Referencia);
 							}
-							bool flag35 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Municipio);
-							if (flag35)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Municipio))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Municipio);
 							}
-							bool flag36 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Estado);
-							if (flag36)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Estado))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Estado);
 							}
-							bool flag37 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Pais);
-							if (flag37)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.Pais))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.Pais);
 							}
-							bool flag38 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.CodigoPostal);
-							if (flag38)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionFiscalTercero.CodigoPostal))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionFiscalTercero.CodigoPostal);
 							}
 						}
-						bool flag39 = porCuentadeTerceros.InformacionAduanera != null;
-						if (flag39)
+						if (porCuentadeTerceros.InformacionAduanera != null)
 						{
-							bool flag40 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionAduanera.Numero);
-							if (flag40)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionAduanera.Numero))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionAduanera.Numero);
 							}
 							// A default DateTime counts as absent, so an unset date adds no field
 							// rather than writing the minimum date.
-							bool flag41 = porCuentadeTerceros.InformacionAduanera.Fecha != default(DateTime);
-							if (flag41)
+							if (porCuentadeTerceros.InformacionAduanera.Fecha != default(DateTime))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionAduanera.Fecha.ToString(h.a(1650513384)));
 							}
-							bool flag42 = !string.IsNullOrEmpty(porCuentadeTerceros.InformacionAduanera.Aduana);
-							if (flag42)
+							if (!string.IsNullOrEmpty(porCuentadeTerceros.InformacionAduanera.Aduana))
 							{
 								this.AgregaMensaje(porCuentadeTerceros.InformacionAduanera.Aduana);
 							}
 						}
-						bool flag43 = porCuentadeTerceros.Parte != null && porCuentadeTerceros.Parte.Count > 0;
-						if (flag43)
+						if (porCuentadeTerceros.Parte != null && porCuentadeTerceros.Parte.Count > 0)
 						{
 							foreach (CFDLib.Entities.Complementos.PagoTerceros.CLS_Parte parte in porCuentadeTerceros.Parte)
 							{
-								bool flag44 = parte.InformacionAduanera != null;
-								if (flag44)
+								if (parte.InformacionAduanera != null)
 								{
 									foreach (CFDLib.Entities.Complementos.PagoTerceros.CLS_InformacionAduanera informacionAduanera2 in parte.InformacionAduanera)
 									{
-										bool flag45 = !string.IsNullOrEmpty(informacionAduanera2.Numero);
-										if (flag45)
+										if (!string.IsNullOrEmpty(informacionAduanera2.Numero))
 										{
 											this.AgregaMensaje(informacionAduanera2.Numero);
 										}
 										// The same default-date rule applies to customs entries of
 										// each third-party part.
-										bool flag46 = informacionAduanera2.Fecha != default(DateTime);
-										if (flag46)
+										if (informacionAduanera2.Fecha != default(DateTime))
 										{
 											this.AgregaMensaje(informacionAduanera2.Fecha.ToString(h.a(1650513384)));
 										}
-										bool flag47 = !string.IsNullOrEmpty(informacionAduanera2.Aduana);
-										if (flag47)
+										if (!string.IsNullOrEmpty(informacionAduanera2.Aduana))
 										{
 											this.AgregaMensaje(informacionAduanera2.Aduana);
 										}
@@ -409,16 +362,13 @@ namespace CFDLib
 								}
 							}
 						}
-						bool flag48 = porCuentadeTerceros.CuentaPredial != null && !string.IsNullOrEmpty(porCuentadeTerceros.CuentaPredial.Numero);
-						if (flag48)
+						if (porCuentadeTerceros.CuentaPredial != null && !string.IsNullOrEmpty(porCuentadeTerceros.CuentaPredial.Numero))
 						{
 							this.AgregaMensaje(porCuentadeTerceros.CuentaPredial.Numero);
 						}
-						bool flag49 = porCuentadeTerceros.Impuestos != null;
-						if (flag49)
+						if (porCuentadeTerceros.Impuestos != null)
 						{
-							bool flag50 = porCuentadeTerceros.Impuestos.Retenciones != null;
-							if (flag50)
+							if (porCuentadeTerceros.Impuestos.Retenciones != null)
 							{
 								foreach (CFDLib.Entities.Complementos.PagoTerceros.CLS_Retencion retencion2 in porCuentadeTerceros.Impuestos.Retenciones)
 								{
@@ -430,27 +380,23 @@ namespace CFDLib
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
-							bool flag51 = porCuentadeTerceros.Impuestos.Traslados != null;
-							if (flag51)
+							if (porCuentadeTerceros.Impuestos.Traslados != null)
 							{
 								foreach (CFDLib.Entities.Complementos.PagoTerceros.CLS_Traslado traslado2 in porCuentadeTerceros.Impuestos.Traslados)
 								{
-									bool flag52 = !string.IsNullOrEmpty(traslado2.Impuesto);
-									if (flag52)
+									if (!string.IsNullOrEmpty(traslado2.Impuesto))
 									{
 										this.AgregaMensaje(traslado2.Impuesto);
 									}
 									// Third-party transfers write the rate with the money format,
 									// not the rate pattern used for invoice transfers. Zero rate
 									// and zero amount are omitted.
-									bool flag53 = traslado2.Tasa > 0.0m;
-									if (flag53)
+									if (traslado2.Tasa > 0.0m)
 									{
 										num = traslado2.Tasa;
 										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
-									bool flag54 = traslado2.Importe > 0.0m;
-									if (flag54)
+									if (traslado2.Importe > 0.0m)
 									{
 										num = traslado2.Importe;
 										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -459,14 +405,12 @@ namespace CFDLib
 							}
 						}
 					}
-					bool flag55 = concepto.Parte != null && concepto.Parte.Count > 0;
-					if (flag55)
+					if (concepto.Parte != null && concepto.Parte.Count > 0)
 					{
 						foreach (CFDLib.Entities.Cfd33.Parte parte2 in concepto.Parte)
 						{
 							this.AgregaMensaje(parte2.ClaveProdServ);
-							bool flag56 = parte2.NoIdentificacion != null;
-							if (flag56)
+							if (parte2.NoIdentificacion != null)
 							{
 								this.AgregaMensaje(parte2.NoIdentificacion);
 							}
@@ -474,28 +418,24 @@ namespace CFDLib
 							// with no separator removal, unlike decimal quantities elsewhere.
 							double cantidadParte = parte2.Cantidad;
 							this.AgregaMensaje(cantidadParte.ToString(h.a(1650518474)));
-							bool flag57 = parte2.Unidad != null;
-							if (flag57)
+							if (parte2.Unidad != null)
 							{
 								this.AgregaMensaje(parte2.Unidad);
 							}
 							this.AgregaMensaje(parte2.Descripcion);
 							// Part ValorUnitario and Importe are written only when positive, so a
 							// zero-priced part omits both.
-							bool flag58 = parte2.ValorUnitario > 0.0m;
-							if (flag58)
+							if (parte2.ValorUnitario > 0.0m)
 							{
 								num = parte2.ValorUnitario;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag59 = parte2.Importe > 0.0m;
-							if (flag59)
+							if (parte2.Importe > 0.0m)
 							{
 								num = parte2.Importe;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag60 = parte2.InformacionAduanera != null && parte2.InformacionAduanera.Count > 0;
-							if (flag60)
+							if (parte2.InformacionAduanera != null && parte2.InformacionAduanera.Count > 0)
 							{
 								foreach (CFDLib.Entities.Cfd33.InformacionAduanera informacionAduanera3 in parte2.InformacionAduanera)
 								{
@@ -509,11 +449,9 @@ namespace CFDLib
 				}
 				// The invoice-level tax block has the same exclusion for h.a(1650491491). It runs
 				// only if at least one retention or transfer list is non-empty.
-				bool flag61 = string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && comprobante.Impuestos != null && ((comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null && comprobante.Impuestos.Retenciones.Retencion.Count > 0) || (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0));
-				if (flag61)
+				if (string.Compare(comprobante.TipoDeComprobante, h.a(1650491491), true) != 0 && comprobante.Impuestos != null && ((comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null && comprobante.Impuestos.Retenciones.Retencion.Count > 0) || (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0)))
 				{
-					bool flag62 = comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null;
-					if (flag62)
+					if (comprobante.Impuestos.Retenciones != null && comprobante.Impuestos.Retenciones.Retencion != null)
 					{
 						foreach (CFDLib.Entities.Cfd33.Retencion retencion3 in comprobante.Impuestos.Retenciones.Retencion)
 						{
@@ -530,8 +468,7 @@ namespace CFDLib
 						num = comprobante.Impuestos.TotalImpuestosRetenidos;
 						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
-					bool flag63 = comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null;
-					if (flag63)
+					if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null)
 					{
 						foreach (CFDLib.Entities.Cfd33.Traslado traslado3 in comprobante.Impuestos.Traslados.Traslado)
 						{
@@ -540,8 +477,7 @@ namespace CFDLib
 							// This is the same rule as for item-level transfers: the rate is
 							// skipped only when it is zero and TipoFactor equals h.a(1650492127).
 							// Importe below is always written.
-							bool flag64 = traslado3.TasaOCuota > 0.0m || traslado3.TipoFactor != h.a(1650492127);
-							if (flag64)
+							if (traslado3.TasaOCuota > 0.0m || traslado3.TipoFactor != h.a(1650492127))
 							{
 								num = traslado3.TasaOCuota;
 								this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
@@ -553,15 +489,13 @@ namespace CFDLib
 					// The transfer total is written whenever the transfer list is non-empty, even
 					// if the total is zero. This differs from the retention total, which needs a
 					// positive value.
-					bool flag65 = comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0;
-					if (flag65)
+					if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0)
 					{
 						num = comprobante.Impuestos.TotalImpuestosTraslados;
 						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 				}
-				bool flag66 = comprobante.Complemento != null && comprobante.Complemento.ImpuestosLocales != null;
-				if (flag66)
+				if (comprobante.Complemento != null && comprobante.Complemento.ImpuestosLocales != null)
 				{
 					// The local tax totals are always recomputed here, overwriting whatever the
 					// caller stored in TotaldeRetenciones and TotaldeTraslados. This mutates the
@@ -569,13 +503,11 @@ namespace CFDLib
 					// Only entries with a non-empty ImpLocRetenido and an Importe above zero are
 					// summed. For example, retentions of 100.5, 20 and 0 give a total of 120.5.
 					comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones = new double?(0.0);
-					bool flag67 = comprobante.Complemento.ImpuestosLocales.RetencionesLocales != null && comprobante.Complemento.ImpuestosLocales.RetencionesLocales.Count > 0;
-					if (flag67)
+					if (comprobante.Complemento.ImpuestosLocales.RetencionesLocales != null && comprobante.Complemento.ImpuestosLocales.RetencionesLocales.Count > 0)
 					{
 						foreach (CFDLib.Entities.RetencionLocalEntity retencionLocalEntity in comprobante.Complemento.ImpuestosLocales.RetencionesLocales)
 						{
-							bool flag68 = !string.IsNullOrEmpty(retencionLocalEntity.ImpLocRetenido) && retencionLocalEntity.Importe > 0.0;
-							if (flag68)
+							if (!string.IsNullOrEmpty(retencionLocalEntity.ImpLocRetenido) && retencionLocalEntity.Importe > 0.0)
 							{
 								CFDLib.Entities.ImpuestosLocalesEntity impuestosLocales = comprobante.Complemento.ImpuestosLocales;
 								double? totaldeRetenciones = impuestosLocales.TotaldeRetenciones;
@@ -587,13 +519,11 @@ namespace CFDLib
 						}
 					}
 					comprobante.Complemento.ImpuestosLocales.TotaldeTraslados = new double?(0.0);
-					bool flag69 = comprobante.Complemento.ImpuestosLocales.TrasladosLocales != null && comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Count > 0;
-					if (flag69)
+					if (comprobante.Complemento.ImpuestosLocales.TrasladosLocales != null && comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Count > 0)
 					{
 						foreach (CFDLib.Entities.TrasladoLocalEntity trasladoLocalEntity in comprobante.Complemento.ImpuestosLocales.TrasladosLocales)
 						{
-							bool flag70 = !string.IsNullOrEmpty(trasladoLocalEntity.ImpLocTrasladado) && trasladoLocalEntity.Importe > 0.0;
-							if (flag70)
+							if (!string.IsNullOrEmpty(trasladoLocalEntity.ImpLocTrasladado) && trasladoLocalEntity.Importe > 0.0)
 							{
 								CFDLib.Entities.ImpuestosLocalesEntity impuestosLocales2 = comprobante.Complemento.ImpuestosLocales;
 								double? totaldeTraslados = impuestosLocales2.TotaldeTraslados;
@@ -606,24 +536,20 @@ namespace CFDLib
 					// neither can be null at this point. This block therefore always runs whenever
 					// ImpuestosLocales is present, and the version and both totals are always
 					// written, even when both are zero.
-					bool flag71 = comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones != null || comprobante.Complemento.ImpuestosLocales.TotaldeTraslados != null;
-					if (flag71)
+					if (comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones != null || comprobante.Complemento.ImpuestosLocales.TotaldeTraslados != null)
 					{
 						this.AgregaMensaje(comprobante.Complemento.ImpuestosLocales.Version);
-						bool flag72 = comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones != null;
-						if (flag72)
+						if (comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones != null)
 						{
 							double totalRetenciones = comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones.Value;
 							this.AgregaMensaje(totalRetenciones.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 						}
-						bool flag73 = comprobante.Complemento.ImpuestosLocales.TotaldeTraslados != null;
-						if (flag73)
+						if (comprobante.Complemento.ImpuestosLocales.TotaldeTraslados != null)
 						{
 							double totalTraslados = comprobante.Complemento.ImpuestosLocales.TotaldeTraslados.Value;
 							this.AgregaMensaje(totalTraslados.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty));
 						}
-						bool flag74 = comprobante.Complemento.ImpuestosLocales.RetencionesLocales != null && comprobante.Complemento.ImpuestosLocales.RetencionesLocales.Count > 0;
-						if (flag74)
+						if (comprobante.Complemento.ImpuestosLocales.RetencionesLocales != null && comprobante.Complemento.ImpuestosLocales.RetencionesLocales.Count > 0)
 						{
 							foreach (CFDLib.Entities.RetencionLocalEntity retencionLocalEntity2 in comprobante.Complemento.ImpuestosLocales.RetencionesLocales)
 							{
@@ -631,8 +557,7 @@ namespace CFDLib
 								// detail lines written here are exactly the ones counted in
 								// TotaldeRetenciones. If the two filters diverge, the total no
 								// longer matches its lines.
-								bool flag75 = !string.IsNullOrEmpty(retencionLocalEntity2.ImpLocRetenido) && retencionLocalEntity2.Importe > 0.0;
-								if (flag75)
+								if (!string.IsNullOrEmpty(retencionLocalEntity2.ImpLocRetenido) && retencionLocalEntity2.Importe > 0.0)
 								{
 									this.AgregaMensaje(retencionLocalEntity2.ImpLocRetenido);
 									double valorRetencion = retencionLocalEntity2.TasadeRetencion;
@@ -642,16 +567,14 @@ namespace CFDLib
 								}
 							}
 						}
-						bool flag76 = comprobante.Complemento.ImpuestosLocales.TrasladosLocales != null && comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Count > 0;
-						if (flag76)
+						if (comprobante.Complemento.ImpuestosLocales.TrasladosLocales != null && comprobante.Complemento.ImpuestosLocales.TrasladosLocales.Count > 0)
 						{
 							foreach (CFDLib.Entities.TrasladoLocalEntity trasladoLocalEntity2 in comprobante.Complemento.ImpuestosLocales.TrasladosLocales)
 							{
 								// This filter mirrors the one used to sum TotaldeTraslados. Keep
 								// the two identical so the written total equals the sum of the
 								// written lines.
-								bool flag77 = !string.IsNullOrEmpty(trasladoLocalEntity2.ImpLocTrasladado) && trasladoLocalEntity2.Importe > 0.0;
-								if (flag77)
+								if (!string.IsNullOrEmpty(trasladoLocalEntity2.ImpLocTrasladado) && trasladoLocalEntity2.Importe > 0.0)
 								{
 									this.AgregaMensaje(trasladoLocalEntity2.ImpLocTrasladado);
 									double valorTraslado = trasladoLocalEntity2.TasadeTraslado;
@@ -665,40 +588,33 @@ namespace CFDLib
 				}
 				// The detallista block runs only when amountTotalAmount is non-zero. referenceDate
 				// is then always written, even if unset.
-				bool flag78 = comprobante.ComplementoDetallista != null && comprobante.ComplementoDetallista.amountTotalAmount != 0.0 && comprobante.ComplementoDetallista.amountTotalAmount != 0.0;
-				if (flag78)
+				if (comprobante.ComplementoDetallista != null && comprobante.ComplementoDetallista.amountTotalAmount != 0.0 && comprobante.ComplementoDetallista.amountTotalAmount != 0.0)
 				{
 					CFDLib.Entities.Cfd33.ComplementoDetallista complementoDetallista = comprobante.ComplementoDetallista;
-					bool flag79 = !string.IsNullOrEmpty(complementoDetallista.documentStructureVersion);
-					if (flag79)
+					if (!string.IsNullOrEmpty(complementoDetallista.documentStructureVersion))
 					{
 						this.AgregaMensaje(complementoDetallista.documentStructureVersion);
 					}
-					bool flag80 = !string.IsNullOrEmpty(complementoDetallista.referenceIdentification);
-					if (flag80)
+					if (!string.IsNullOrEmpty(complementoDetallista.referenceIdentification))
 					{
 						this.AgregaMensaje(complementoDetallista.referenceIdentification);
 					}
 					this.AgregaMensaje(complementoDetallista.referenceDate.ToString(h.a(1650513384)));
-					bool flag81 = !string.IsNullOrEmpty(complementoDetallista.glnBuyer);
-					if (flag81)
+					if (!string.IsNullOrEmpty(complementoDetallista.glnBuyer))
 					{
 						this.AgregaMensaje(complementoDetallista.glnBuyer);
 					}
-					bool flag82 = !string.IsNullOrEmpty(complementoDetallista.glnOfSeller);
-					if (flag82)
+					if (!string.IsNullOrEmpty(complementoDetallista.glnOfSeller))
 					{
 						this.AgregaMensaje(complementoDetallista.glnOfSeller);
 					}
-					bool flag83 = !string.IsNullOrEmpty(complementoDetallista.alternatePartyIdentification);
-					if (flag83)
+					if (!string.IsNullOrEmpty(complementoDetallista.alternatePartyIdentification))
 					{
 						this.AgregaMensaje(complementoDetallista.alternatePartyIdentification);
 					}
 					double montoDetallista = complementoDetallista.amountTotalAmount;
 					this.AgregaMensaje(montoDetallista.ToString(format).Replace(h.a(1650513307), string.Empty));
-					bool flag84 = !string.IsNullOrEmpty(complementoDetallista.specialServicesTypeOfTotalAllowanceCharge);
-					if (flag84)
+					if (!string.IsNullOrEmpty(complementoDetallista.specialServicesTypeOfTotalAllowanceCharge))
 					{
 						this.AgregaMensaje(complementoDetallista.specialServicesTypeOfTotalAllowanceCharge);
 					}
@@ -708,33 +624,27 @@ namespace CFDLib
 				}
 				// The payment supplement is emitted only when Pagos has at least one entry. With
 				// an empty list, even its Version is left out.
-				bool flag85 = comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null && comprobante.Complemento.RecepcionPagos.Pagos != null && comprobante.Complemento.RecepcionPagos.Pagos.Count > 0;
-				if (flag85)
+				if (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null && comprobante.Complemento.RecepcionPagos.Pagos != null && comprobante.Complemento.RecepcionPagos.Pagos.Count > 0)
 				{
-					bool flag86 = !string.IsNullOrEmpty(comprobante.Complemento.RecepcionPagos.Version);
-					if (flag86)
+					if (!string.IsNullOrEmpty(comprobante.Complemento.RecepcionPagos.Version))
 					{
 						this.AgregaMensaje(comprobante.Complemento.RecepcionPagos.Version);
 					}
 					foreach (CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago pago in comprobante.Complemento.RecepcionPagos.Pagos)
 					{
-						bool flag87 = !string.IsNullOrEmpty(pago.FechaPago);
-						if (flag87)
+						if (!string.IsNullOrEmpty(pago.FechaPago))
 						{
 							this.AgregaMensaje(pago.FechaPago);
 						}
-						bool flag88 = !string.IsNullOrEmpty(pago.FormaDePagoP);
-						if (flag88)
+						if (!string.IsNullOrEmpty(pago.FormaDePagoP))
 						{
 							this.AgregaMensaje(pago.FormaDePagoP);
 						}
-						bool flag89 = !string.IsNullOrEmpty(pago.MonedaP);
-						if (flag89)
+						if (!string.IsNullOrEmpty(pago.MonedaP))
 						{
 							this.AgregaMensaje(pago.MonedaP);
 						}
-						bool flag90 = !string.IsNullOrEmpty(pago.TipoCambioP);
-						if (flag90)
+						if (!string.IsNullOrEmpty(pago.TipoCambioP))
 						{
 							// Payment numbers are stored as strings and re-parsed with
 							// Convert.ToDecimal, which uses the current culture. A non-numeric
@@ -744,182 +654,149 @@ namespace CFDLib
 							num = Convert.ToDecimal(pago.TipoCambioP);
 							this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
 						}
-						bool flag91 = !string.IsNullOrEmpty(pago.Monto);
-						if (flag91)
+						if (!string.IsNullOrEmpty(pago.Monto))
 						{
 							num = Convert.ToDecimal(pago.Monto);
 							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 						}
-						bool flag92 = !string.IsNullOrEmpty(pago.NumOperacion);
-						if (flag92)
+						if (!string.IsNullOrEmpty(pago.NumOperacion))
 						{
 							this.AgregaMensaje(pago.NumOperacion);
 						}
-						bool flag93 = !string.IsNullOrEmpty(pago.RfcEmisorCtaOrd);
-						if (flag93)
+						if (!string.IsNullOrEmpty(pago.RfcEmisorCtaOrd))
 						{
 							this.AgregaMensaje(pago.RfcEmisorCtaOrd);
 						}
-						bool flag94 = !string.IsNullOrEmpty(pago.NomBancoOrdExt);
-						if (flag94)
+						if (!string.IsNullOrEmpty(pago.NomBancoOrdExt))
 						{
 							this.AgregaMensaje(pago.NomBancoOrdExt);
 						}
-						bool flag95 = !string.IsNullOrEmpty(pago.CtaOrdenante);
-						if (flag95)
+						if (!string.IsNullOrEmpty(pago.CtaOrdenante))
 						{
 							this.AgregaMensaje(pago.CtaOrdenante);
 						}
-						bool flag96 = !string.IsNullOrEmpty(pago.RfcEmisorCtaBen);
-						if (flag96)
+						if (!string.IsNullOrEmpty(pago.RfcEmisorCtaBen))
 						{
 							this.AgregaMensaje(pago.RfcEmisorCtaBen);
 						}
-						bool flag97 = !string.IsNullOrEmpty(pago.CtaBeneficiario);
-						if (flag97)
+						if (!string.IsNullOrEmpty(pago.CtaBeneficiario))
 						{
 							this.AgregaMensaje(pago.CtaBeneficiario);
 						}
-						bool flag98 = !string.IsNullOrEmpty(pago.TipoCadPago);
-						if (flag98)
+						if (!string.IsNullOrEmpty(pago.TipoCadPago))
 						{
 							this.AgregaMensaje(pago.TipoCadPago);
 						}
-						bool flag99 = !string.IsNullOrEmpty(pago.CertPago);
-						if (flag99)
+						if (!string.IsNullOrEmpty(pago.CertPago))
 						{
 							this.AgregaMensaje(pago.CertPago);
 						}
-						bool flag100 = !string.IsNullOrEmpty(pago.CadPago);
-						if (flag100)
+						if (!string.IsNullOrEmpty(pago.CadPago))
 						{
 							this.AgregaMensaje(pago.CadPago);
 						}
-						bool flag101 = !string.IsNullOrEmpty(pago.SelloPago);
-						if (flag101)
+						if (!string.IsNullOrEmpty(pago.SelloPago))
 						{
 							this.AgregaMensaje(pago.SelloPago);
 						}
-						bool flag102 = pago.Documentos != null;
-						if (flag102)
+						if (pago.Documentos != null)
 						{
 							foreach (CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado doctoRelacionado in pago.Documentos)
 							{
-								bool flag103 = !string.IsNullOrEmpty(doctoRelacionado.IdDocumento);
-								if (flag103)
+								if (!string.IsNullOrEmpty(doctoRelacionado.IdDocumento))
 								{
 									this.AgregaMensaje(doctoRelacionado.IdDocumento);
 								}
-								bool flag104 = !string.IsNullOrEmpty(doctoRelacionado.Serie);
-								if (flag104)
+								if (!string.IsNullOrEmpty(doctoRelacionado.Serie))
 								{
 									this.AgregaMensaje(doctoRelacionado.Serie);
 								}
-								bool flag105 = !string.IsNullOrEmpty(doctoRelacionado.Folio);
-								if (flag105)
+								if (!string.IsNullOrEmpty(doctoRelacionado.Folio))
 								{
 									this.AgregaMensaje(doctoRelacionado.Folio);
 								}
-								bool flag106 = !string.IsNullOrEmpty(doctoRelacionado.MonedaDR);
-								if (flag106)
+								if (!string.IsNullOrEmpty(doctoRelacionado.MonedaDR))
 								{
 									this.AgregaMensaje(doctoRelacionado.MonedaDR);
 								}
-								bool flag107 = !string.IsNullOrEmpty(doctoRelacionado.TipoCambioDR);
-								if (flag107)
+								if (!string.IsNullOrEmpty(doctoRelacionado.TipoCambioDR))
 								{
 									num = Convert.ToDecimal(doctoRelacionado.TipoCambioDR);
 									this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
 								}
-								bool flag108 = !string.IsNullOrEmpty(doctoRelacionado.MetodoDePagoDR);
-								if (flag108)
+								if (!string.IsNullOrEmpty(doctoRelacionado.MetodoDePagoDR))
 								{
 									this.AgregaMensaje(doctoRelacionado.MetodoDePagoDR);
 								}
-								bool flag109 = !string.IsNullOrEmpty(doctoRelacionado.NumParcialidad);
-								if (flag109)
+								if (!string.IsNullOrEmpty(doctoRelacionado.NumParcialidad))
 								{
 									this.AgregaMensaje(doctoRelacionado.NumParcialidad);
 								}
-								bool flag110 = !string.IsNullOrEmpty(doctoRelacionado.ImpSaldoAnt);
-								if (flag110)
+								if (!string.IsNullOrEmpty(doctoRelacionado.ImpSaldoAnt))
 								{
 									// ImpSaldoAnt, ImpPagado and ImpSaldoInsoluto are re-parsed
 									// and formatted with CantidadDecimales, then trimmed.
 									num = Convert.ToDecimal(doctoRelacionado.ImpSaldoAnt);
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
-								bool flag111 = !string.IsNullOrEmpty(doctoRelacionado.ImpPagado);
-								if (flag111)
+								if (!string.IsNullOrEmpty(doctoRelacionado.ImpPagado))
 								{
 									num = Convert.ToDecimal(doctoRelacionado.ImpPagado);
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
-								bool flag112 = !string.IsNullOrEmpty(doctoRelacionado.ImpSaldoInsoluto);
-								if (flag112)
+								if (!string.IsNullOrEmpty(doctoRelacionado.ImpSaldoInsoluto))
 								{
 									num = Convert.ToDecimal(doctoRelacionado.ImpSaldoInsoluto);
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 							}
 						}
-						bool flag113 = pago.Impuestos != null;
-						if (flag113)
+						if (pago.Impuestos != null)
 						{
 							foreach (CFDLib.Entities.Complementos.RecepcionPagos.CLS_Impuestos cls_Impuestos in pago.Impuestos)
 							{
 								// Payment tax totals and their lines are written exactly as
 								// stored, with no numeric reformatting. Their text must already be
 								// in the final form.
-								bool flag114 = !string.IsNullOrEmpty(cls_Impuestos.TotalImpuestosRetenidos);
-								if (flag114)
+								if (!string.IsNullOrEmpty(cls_Impuestos.TotalImpuestosRetenidos))
 								{
 									this.AgregaMensaje(cls_Impuestos.TotalImpuestosRetenidos);
 								}
-								bool flag115 = !string.IsNullOrEmpty(cls_Impuestos.TotalImpuestosTrasladados);
-								if (flag115)
+								if (!string.IsNullOrEmpty(cls_Impuestos.TotalImpuestosTrasladados))
 								{
 									this.AgregaMensaje(cls_Impuestos.TotalImpuestosTrasladados);
 								}
-								bool flag116 = cls_Impuestos.Retenciones != null;
-								if (flag116)
+								if (cls_Impuestos.Retenciones != null)
 								{
 									foreach (CFDLib.Entities.Complementos.RecepcionPagos.CLS_Retencion retencion4 in cls_Impuestos.Retenciones)
 									{
-										bool flag117 = !string.IsNullOrEmpty(retencion4.Impuesto);
-										if (flag117)
+										if (!string.IsNullOrEmpty(retencion4.Impuesto))
 										{
 											this.AgregaMensaje(retencion4.Impuesto);
 										}
-										bool flag118 = !string.IsNullOrEmpty(retencion4.Importe);
-										if (flag118)
+										if (!string.IsNullOrEmpty(retencion4.Importe))
 										{
 											this.AgregaMensaje(retencion4.Importe);
 										}
 									}
 								}
-								bool flag119 = cls_Impuestos.Traslados != null;
-								if (flag119)
+								if (cls_Impuestos.Traslados != null)
 								{
 									foreach (CFDLib.Entities.Complementos.RecepcionPagos.CLS_Traslado traslado4 in cls_Impuestos.Traslados)
 									{
-										bool flag120 = !string.IsNullOrEmpty(traslado4.Impuesto);
-										if (flag120)
+										if (!string.IsNullOrEmpty(traslado4.Impuesto))
 										{
 											this.AgregaMensaje(traslado4.Impuesto);
 										}
-										bool flag121 = !string.IsNullOrEmpty(traslado4.TipoFactor);
-										if (flag121)
+										if (!string.IsNullOrEmpty(traslado4.TipoFactor))
 										{
 											this.AgregaMensaje(traslado4.TipoFactor);
 										}
-										bool flag122 = !string.IsNullOrEmpty(traslado4.TasaOCuota);
-										if (flag122)
+										if (!string.IsNullOrEmpty(traslado4.TasaOCuota))
 										{
 											this.AgregaMensaje(traslado4.TasaOCuota);
 										}
-										bool flag123 = !string.IsNullOrEmpty(traslado4.Importe);
-										if (flag123)
+										if (!string.IsNullOrEmpty(traslado4.Importe))
 										{
 											this.AgregaMensaje(traslado4.Importe);
 										}
@@ -929,8 +806,7 @@ namespace CFDLib
 						}
 					}
 				}
-				bool flag124 = comprobante.Complemento != null && comprobante.Complemento.ComercioExterior != null;
-				if (flag124)
+				if (comprobante.Complemento != null && comprobante.Complemento.ComercioExterior != null)
 				{
 					RegexOptions options = RegexOptions.None;
 					// The regex is built once per call and reused for every address field below.
@@ -939,60 +815,49 @@ namespace CFDLib
 					Regex regex = new Regex(h.a(1650513362), options);
 					foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_ComercioExteriorEntity cls_ComercioExteriorEntity in comprobante.Complemento.ComercioExterior)
 					{
-						bool flag125 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Version);
-						if (flag125)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Version))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Version);
 						}
-						bool flag126 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.MotivoTraslado);
-						if (flag126)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.MotivoTraslado))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.MotivoTraslado);
 						}
-						bool flag127 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.TipoOperacion);
-						if (flag127)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.TipoOperacion))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.TipoOperacion);
 						}
-						bool flag128 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.ClaveDePedimento);
-						if (flag128)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.ClaveDePedimento))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.ClaveDePedimento);
 						}
-						bool flag129 = cls_ComercioExteriorEntity.CertificadoOrigen != null;
-						if (flag129)
+						if (cls_ComercioExteriorEntity.CertificadoOrigen != null)
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.CertificadoOrigen.ToString());
 						}
-						bool flag130 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.NumCertificadoOrigen);
-						if (flag130)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.NumCertificadoOrigen))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.NumCertificadoOrigen);
 						}
-						bool flag131 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.NumeroExportadorConfiable);
-						if (flag131)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.NumeroExportadorConfiable))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.NumeroExportadorConfiable);
 						}
-						bool flag132 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Incoterm);
-						if (flag132)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Incoterm))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Incoterm);
 						}
-						bool flag133 = cls_ComercioExteriorEntity.Subdivision != null;
-						if (flag133)
+						if (cls_ComercioExteriorEntity.Subdivision != null)
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Subdivision.ToString());
 						}
-						bool flag134 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Observaciones);
-						if (flag134)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Observaciones))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Observaciones);
 						}
 						// TipoCambioUSD is written with the decimal's own ToString when it is
 						// non-zero, so its stored scale decides the digits.
-						bool flag135 = cls_ComercioExteriorEntity.TipoCambioUSD != 0.0m;
-						if (flag135)
+						if (cls_ComercioExteriorEntity.TipoCambioUSD != 0.0m)
 						{
 							num = cls_ComercioExteriorEntity.TipoCambioUSD;
 							this.AgregaMensaje(num.ToString());
@@ -1003,220 +868,178 @@ namespace CFDLib
 						// Emisor and its Domicilio are dereferenced unconditionally, so both must
 						// be non-null. The same applies to Receptor, Destinatario, their
 						// Domicilio, Mercancias and each DescripcionesEspecificas.
-						bool flag136 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Curp);
-						if (flag136)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Curp))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Emisor.Curp);
 						}
-						bool flag137 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Calle);
-						if (flag137)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Calle))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Calle.Trim(), h.a(1650513344)));
 						}
-						bool flag138 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroExterior);
-						if (flag138)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroExterior))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
 						}
-						bool flag139 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroInterior);
-						if (flag139)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroInterior))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
 						}
-						bool flag140 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Colonia);
-						if (flag140)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Colonia))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Colonia.Trim(), h.a(1650513344)));
 						}
-						bool flag141 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Localidad);
-						if (flag141)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Localidad))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Localidad.Trim(), h.a(1650513344)));
 						}
-						bool flag142 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Referencia);
-						if (flag142)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Referencia))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Referencia.Trim(), h.a(1650513344)));
 						}
-						bool flag143 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Municipio);
-						if (flag143)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Municipio))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Municipio.Trim(), h.a(1650513344)));
 						}
-						bool flag144 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Estado);
-						if (flag144)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Estado))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Estado.Trim(), h.a(1650513344)));
 						}
-						bool flag145 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Pais);
-						if (flag145)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.Pais))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Emisor.Domicilio.Pais.Trim(), h.a(1650513344)));
 						}
-						bool flag146 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.CodigoPostal);
-						if (flag146)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Emisor.Domicilio.CodigoPostal))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Emisor.Domicilio.CodigoPostal);
 						}
 						// The block is entered unless the ID is exactly the empty string, so a
 						// null ID still enters. The inner null-or-empty check then skips it.
-						bool flag147 = cls_ComercioExteriorEntity.Propietario != null && cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib != string.Empty;
-						if (flag147)
+						if (cls_ComercioExteriorEntity.Propietario != null && cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib != string.Empty)
 						{
-							bool flag148 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib);
-							if (flag148)
+							if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib))
 							{
 								this.AgregaMensaje(cls_ComercioExteriorEntity.Propietario.PropietarioNumRegIdTrib);
 							}
-							bool flag149 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Propietario.ResidenciaFiscal);
-							if (flag149)
+							if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Propietario.ResidenciaFiscal))
 							{
 								this.AgregaMensaje(cls_ComercioExteriorEntity.Propietario.ResidenciaFiscal);
 							}
 						}
-						bool flag150 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.NumRegIdTrib);
-						if (flag150)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.NumRegIdTrib))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Receptor.NumRegIdTrib);
 						}
-						bool flag151 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Calle);
-						if (flag151)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Calle))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Calle.Trim(), h.a(1650513344)));
 						}
-						bool flag152 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroExterior);
-						if (flag152)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroExterior))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
 						}
-						bool flag153 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroInterior);
-						if (flag153)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroInterior))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
 						}
-						bool flag154 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Colonia);
-						if (flag154)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Colonia))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Colonia.Trim(), h.a(1650513344)));
 						}
-						bool flag155 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Localidad);
-						if (flag155)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Localidad))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Localidad.Trim(), h.a(1650513344)));
 						}
-						bool flag156 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Referencia);
-						if (flag156)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Referencia))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Referencia.Trim(), h.a(1650513344)));
 						}
-						bool flag157 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Municipio);
-						if (flag157)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Municipio))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Municipio.Trim(), h.a(1650513344)));
 						}
-						bool flag158 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Estado);
-						if (flag158)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Estado))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Estado.Trim(), h.a(1650513344)));
 						}
-						bool flag159 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Pais);
-						if (flag159)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.Pais))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Receptor.Domicilio.Pais.Trim(), h.a(1650513344)));
 						}
-						bool flag160 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.CodigoPostal);
-						if (flag160)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Receptor.Domicilio.CodigoPostal))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Receptor.Domicilio.CodigoPostal);
 						}
-						bool flag161 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.NumRegIdTrib);
-						if (flag161)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.NumRegIdTrib))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Destinatario.NumRegIdTrib);
 						}
-						bool flag162 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Nombre);
-						if (flag162)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Nombre))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Nombre.Trim(), h.a(1650513344)));
 						}
-						bool flag163 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Calle);
-						if (flag163)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Calle))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Calle.Trim(), h.a(1650513344)));
 						}
-						bool flag164 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroExterior);
-						if (flag164)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroExterior))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroExterior.Trim(), h.a(1650513344)));
 						}
-						bool flag165 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroInterior);
-						if (flag165)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroInterior))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.NumeroInterior.Trim(), h.a(1650513344)));
 						}
-						bool flag166 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Colonia);
-						if (flag166)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Colonia))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Colonia.Trim(), h.a(1650513344)));
 						}
-						bool flag167 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Localidad);
-						if (flag167)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Localidad))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Localidad.Trim(), h.a(1650513344)));
 						}
-						bool flag168 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Referencia);
-						if (flag168)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Referencia))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Referencia.Trim(), h.a(1650513344)));
 						}
-						bool flag169 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Municipio);
-						if (flag169)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Municipio))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Municipio.Trim(), h.a(1650513344)));
 						}
-						bool flag170 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Estado);
-						if (flag170)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Estado))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Estado.Trim(), h.a(1650513344)));
 						}
-						bool flag171 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Pais);
-						if (flag171)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.Pais))
 						{
 							this.AgregaMensaje(regex.Replace(cls_ComercioExteriorEntity.Destinatario.Domicilio.Pais.Trim(), h.a(1650513344)));
 						}
-						bool flag172 = !string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.CodigoPostal);
-						if (flag172)
+						if (!string.IsNullOrEmpty(cls_ComercioExteriorEntity.Destinatario.Domicilio.CodigoPostal))
 						{
 							this.AgregaMensaje(cls_ComercioExteriorEntity.Destinatario.Domicilio.CodigoPostal);
 						}
 						foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_Mercancia cls_Mercancia in cls_ComercioExteriorEntity.Mercancias)
 						{
-							bool flag173 = !string.IsNullOrEmpty(cls_Mercancia.NoIdentificacion);
-							if (flag173)
+							if (!string.IsNullOrEmpty(cls_Mercancia.NoIdentificacion))
 							{
 								this.AgregaMensaje(cls_Mercancia.NoIdentificacion);
 							}
-							bool flag174 = !string.IsNullOrEmpty(cls_Mercancia.FraccionArancelaria);
-							if (flag174)
+							if (!string.IsNullOrEmpty(cls_Mercancia.FraccionArancelaria))
 							{
 								this.AgregaMensaje(cls_Mercancia.FraccionArancelaria);
 							}
 							// CantidadAduana and ValorUnitarioAduana are written with their own
 							// ToString and only when non-zero. ValorDolares is always written with
 							// h.a(1650513407).
-							bool flag175 = cls_Mercancia.CantidadAduana != 0.0m;
-							if (flag175)
+							if (cls_Mercancia.CantidadAduana != 0.0m)
 							{
 								num = cls_Mercancia.CantidadAduana;
 								this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty).Trim());
 							}
-							bool flag176 = !string.IsNullOrEmpty(cls_Mercancia.UnidadAduana);
-							if (flag176)
+							if (!string.IsNullOrEmpty(cls_Mercancia.UnidadAduana))
 							{
 								this.AgregaMensaje(cls_Mercancia.UnidadAduana);
 							}
-							bool flag177 = cls_Mercancia.ValorUnitarioAduana != 0.0m;
-							if (flag177)
+							if (cls_Mercancia.ValorUnitarioAduana != 0.0m)
 							{
 								num = cls_Mercancia.ValorUnitarioAduana;
 								this.AgregaMensaje(num.ToString());
@@ -1225,23 +1048,19 @@ namespace CFDLib
 							this.AgregaMensaje(num.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
 							foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_DescripcionEspecifica descripcionEspecifica in cls_Mercancia.DescripcionesEspecificas)
 							{
-								bool flag178 = !string.IsNullOrEmpty(descripcionEspecifica.Marca);
-								if (flag178)
+								if (!string.IsNullOrEmpty(descripcionEspecifica.Marca))
 								{
 									this.AgregaMensaje(descripcionEspecifica.Marca);
 								}
-								bool flag179 = !string.IsNullOrEmpty(descripcionEspecifica.Modelo);
-								if (flag179)
+								if (!string.IsNullOrEmpty(descripcionEspecifica.Modelo))
 								{
 									this.AgregaMensaje(descripcionEspecifica.Modelo);
 								}
-								bool flag180 = !string.IsNullOrEmpty(descripcionEspecifica.SubModelo);
-								if (flag180)
+								if (!string.IsNullOrEmpty(descripcionEspecifica.SubModelo))
 								{
 									this.AgregaMensaje(descripcionEspecifica.SubModelo);
 								}
-								bool flag181 = !string.IsNullOrEmpty(descripcionEspecifica.NumeroSerie);
-								if (flag181)
+								if (!string.IsNullOrEmpty(descripcionEspecifica.NumeroSerie))
 								{
 									this.AgregaMensaje(descripcionEspecifica.NumeroSerie);
 								}
@@ -1249,30 +1068,25 @@ namespace CFDLib
 						}
 					}
 				}
-				bool flag182 = comprobante.Complemento != null && comprobante.Complemento.INEConstruccion != null;
-				if (flag182)
+				if (comprobante.Complemento != null && comprobante.Complemento.INEConstruccion != null)
 				{
 					foreach (CFDLib.Entities.INEConstruccion.CLS_INEEntity cls_INEEntity in comprobante.Complemento.INEConstruccion)
 					{
-						bool flag183 = !string.IsNullOrEmpty(cls_INEEntity.Version);
-						if (flag183)
+						if (!string.IsNullOrEmpty(cls_INEEntity.Version))
 						{
 							this.AgregaMensaje(cls_INEEntity.Version);
 						}
-						bool flag184 = !string.IsNullOrEmpty(cls_INEEntity.TipoProceso);
-						if (flag184)
+						if (!string.IsNullOrEmpty(cls_INEEntity.TipoProceso))
 						{
 							this.AgregaMensaje(cls_INEEntity.TipoProceso);
 						}
-						bool flag185 = !string.IsNullOrEmpty(cls_INEEntity.TipoComite);
-						if (flag185)
+						if (!string.IsNullOrEmpty(cls_INEEntity.TipoComite))
 						{
 							this.AgregaMensaje(cls_INEEntity.TipoComite);
 						}
 						// An IdContabilidad of zero counts as absent, both here and for each
 						// entity's accounting entries.
-						bool flag186 = cls_INEEntity.IdContabilidad != 0;
-						if (flag186)
+						if (cls_INEEntity.IdContabilidad != 0)
 						{
 							int idContabilidad = cls_INEEntity.IdContabilidad;
 							this.AgregaMensaje(idContabilidad.ToString());
@@ -1281,20 +1095,17 @@ namespace CFDLib
 						// iterated without a check.
 						foreach (CFDLib.Entities.INEConstruccion.CLS_Entidad entidad in cls_INEEntity.Entidad)
 						{
-							bool flag187 = !string.IsNullOrEmpty(entidad.ClaveEntidad);
-							if (flag187)
+							if (!string.IsNullOrEmpty(entidad.ClaveEntidad))
 							{
 								this.AgregaMensaje(entidad.ClaveEntidad);
 							}
-							bool flag188 = !string.IsNullOrEmpty(entidad.Ambito);
-							if (flag188)
+							if (!string.IsNullOrEmpty(entidad.Ambito))
 							{
 								this.AgregaMensaje(entidad.Ambito);
 							}
 							foreach (CFDLib.Entities.INEConstruccion.CLS_Contabilidad contabilidad in entidad.Contabilidad)
 							{
-								bool flag189 = contabilidad.IdContabilidad != 0;
-								if (flag189)
+								if (contabilidad.IdContabilidad != 0)
 								{
 									int idContabilidad = contabilidad.IdContabilidad;
 									this.AgregaMensaje(idContabilidad.ToString());
@@ -1303,8 +1114,7 @@ namespace CFDLib
 						}
 					}
 				}
-				bool flag190 = comprobante.Complemento != null && comprobante.Complemento.NominaEntity12 != null;
-				if (flag190)
+				if (comprobante.Complemento != null && comprobante.Complemento.NominaEntity12 != null)
 				{
 					foreach (CFDLib.Entities.Complementos.Nomina12.NominaEntity nominaEntity in comprobante.Complemento.NominaEntity12)
 					{
@@ -1318,14 +1128,12 @@ namespace CFDLib
 						num = nominaEntity.NumDiasPagados;
 						// Paid days use their own pattern h.a(1650513369), not the money format.
 						this.AgregaMensaje(num.ToString(h.a(1650513369)).Replace(h.a(1650513307), string.Empty));
-						bool flag191 = nominaEntity.TotalPercepciones != 0.0m;
-						if (flag191)
+						if (nominaEntity.TotalPercepciones != 0.0m)
 						{
 							num = nominaEntity.TotalPercepciones;
 							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
-						bool flag192 = nominaEntity.TotalDeducciones != 0.0m;
-						if (flag192)
+						if (nominaEntity.TotalDeducciones != 0.0m)
 						{
 							num = nominaEntity.TotalDeducciones;
 							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -1335,19 +1143,16 @@ namespace CFDLib
 						// equals h.a(1650491907). For example, a single such entry with a zero
 						// total writes the zero, while two entries with a zero total write
 						// nothing.
-						bool flag193 = nominaEntity.OtrosPagos != null && nominaEntity.OtrosPagos.Count > 0;
-						if (flag193)
+						if (nominaEntity.OtrosPagos != null && nominaEntity.OtrosPagos.Count > 0)
 						{
-							bool flag194 = nominaEntity.TotalOtrosPagos != 0.0m;
-							if (flag194)
+							if (nominaEntity.TotalOtrosPagos != 0.0m)
 							{
 								num = nominaEntity.TotalOtrosPagos;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							else
 							{
-								bool flag195 = nominaEntity.OtrosPagos.Count == 1 && nominaEntity.OtrosPagos[0].TipoOtroPago == h.a(1650491907) && nominaEntity.TotalOtrosPagos == 0.0m;
-								if (flag195)
+								if (nominaEntity.OtrosPagos.Count == 1 && nominaEntity.OtrosPagos[0].TipoOtroPago == h.a(1650491907) && nominaEntity.TotalOtrosPagos == 0.0m)
 								{
 									num = nominaEntity.TotalOtrosPagos;
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -1356,26 +1161,21 @@ namespace CFDLib
 						}
 						// Nomina Emisor is dereferenced without a null check, while Receptor is
 						// checked below.
-						bool flag196 = !string.IsNullOrEmpty(nominaEntity.Emisor.Curp);
-						if (flag196)
+						if (!string.IsNullOrEmpty(nominaEntity.Emisor.Curp))
 						{
 							this.AgregaMensaje(nominaEntity.Emisor.Curp);
 						}
-						bool flag197 = !string.IsNullOrEmpty(nominaEntity.Emisor.RegistroPatronal);
-						if (flag197)
+						if (!string.IsNullOrEmpty(nominaEntity.Emisor.RegistroPatronal))
 						{
 							this.AgregaMensaje(nominaEntity.Emisor.RegistroPatronal);
 						}
-						bool flag198 = !string.IsNullOrEmpty(nominaEntity.Emisor.RfcPatronOrigen);
-						if (flag198)
+						if (!string.IsNullOrEmpty(nominaEntity.Emisor.RfcPatronOrigen))
 						{
 							this.AgregaMensaje(nominaEntity.Emisor.RfcPatronOrigen);
 						}
-						bool flag199 = nominaEntity.Emisor.EntidadSNCF != null;
-						if (flag199)
+						if (nominaEntity.Emisor.EntidadSNCF != null)
 						{
-							bool flag200 = !string.IsNullOrEmpty(nominaEntity.Emisor.EntidadSNCF.OrigenRecurso);
-							if (flag200)
+							if (!string.IsNullOrEmpty(nominaEntity.Emisor.EntidadSNCF.OrigenRecurso))
 							{
 								this.AgregaMensaje(nominaEntity.Emisor.EntidadSNCF.OrigenRecurso);
 							}
@@ -1384,97 +1184,79 @@ namespace CFDLib
 							num = nominaEntity.Emisor.EntidadSNCF.MontoRecursoPropio;
 							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
-						bool flag201 = nominaEntity.Receptor != null;
-						if (flag201)
+						if (nominaEntity.Receptor != null)
 						{
-							bool flag202 = !string.IsNullOrEmpty(nominaEntity.Receptor.Curp);
-							if (flag202)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.Curp))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.Curp);
 							}
-							bool flag203 = !string.IsNullOrEmpty(nominaEntity.Receptor.NumSeguridadSocial);
-							if (flag203)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.NumSeguridadSocial))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.NumSeguridadSocial);
 							}
-							bool flag204 = nominaEntity.Receptor.FechaInicioRelLaboral != default(DateTime);
-							if (flag204)
+							if (nominaEntity.Receptor.FechaInicioRelLaboral != default(DateTime))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.FechaInicioRelLaboral.ToString(h.a(1650513384)));
 							}
-							bool flag205 = !string.IsNullOrEmpty(nominaEntity.Receptor.Antigüedad);
-							if (flag205)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.Antigüedad))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.Antigüedad.ToString());
 							}
-							bool flag206 = !string.IsNullOrEmpty(nominaEntity.Receptor.TipoContrato);
-							if (flag206)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.TipoContrato))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.TipoContrato);
 							}
-							bool flag207 = !string.IsNullOrEmpty(nominaEntity.Receptor.Sindicalizado);
-							if (flag207)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.Sindicalizado))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.Sindicalizado.ToString());
 							}
-							bool flag208 = !string.IsNullOrEmpty(nominaEntity.Receptor.TipoJornada);
-							if (flag208)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.TipoJornada))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.TipoJornada);
 							}
 							// TipoRegimen and ClaveEntFed are written unconditionally, with no
 							// empty check.
 							this.AgregaMensaje(nominaEntity.Receptor.TipoRegimen.ToString());
-							bool flag209 = !string.IsNullOrEmpty(nominaEntity.Receptor.NumEmpleado);
-							if (flag209)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.NumEmpleado))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.NumEmpleado);
 							}
-							bool flag210 = !string.IsNullOrEmpty(nominaEntity.Receptor.Departamento);
-							if (flag210)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.Departamento))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.Departamento);
 							}
-							bool flag211 = !string.IsNullOrEmpty(nominaEntity.Receptor.Puesto);
-							if (flag211)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.Puesto))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.Puesto);
 							}
-							bool flag212 = !string.IsNullOrEmpty(nominaEntity.Receptor.RiesgoPuesto);
-							if (flag212)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.RiesgoPuesto))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.RiesgoPuesto.ToString());
 							}
-							bool flag213 = !string.IsNullOrEmpty(nominaEntity.Receptor.PeriodicidadPago);
-							if (flag213)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.PeriodicidadPago))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.PeriodicidadPago);
 							}
-							bool flag214 = !string.IsNullOrEmpty(nominaEntity.Receptor.Banco);
-							if (flag214)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.Banco))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.Banco.ToString());
 							}
-							bool flag215 = !string.IsNullOrEmpty(nominaEntity.Receptor.CuentaBancaria);
-							if (flag215)
+							if (!string.IsNullOrEmpty(nominaEntity.Receptor.CuentaBancaria))
 							{
 								this.AgregaMensaje(nominaEntity.Receptor.CuentaBancaria.ToString());
 							}
-							bool flag216 = nominaEntity.Receptor.SalarioBaseCotApor != 0.0m;
-							if (flag216)
+							if (nominaEntity.Receptor.SalarioBaseCotApor != 0.0m)
 							{
 								num = nominaEntity.Receptor.SalarioBaseCotApor;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag217 = nominaEntity.Receptor.SalarioDiarioIntegrado != 0.0m;
-							if (flag217)
+							if (nominaEntity.Receptor.SalarioDiarioIntegrado != 0.0m)
 							{
 								num = nominaEntity.Receptor.SalarioDiarioIntegrado;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							this.AgregaMensaje(nominaEntity.Receptor.ClaveEntFed.ToString());
-							bool flag218 = nominaEntity.Receptor.SubContrataciones != null && nominaEntity.Receptor.SubContrataciones.Count > 0;
-							if (flag218)
+							if (nominaEntity.Receptor.SubContrataciones != null && nominaEntity.Receptor.SubContrataciones.Count > 0)
 							{
 								foreach (CFDLib.Entities.Complementos.Nomina12.SubContratacionEntity subContratacionEntity in nominaEntity.Receptor.SubContrataciones)
 								{
@@ -1484,23 +1266,19 @@ namespace CFDLib
 								}
 							}
 						}
-						bool flag219 = nominaEntity.Percepciones != null;
-						if (flag219)
+						if (nominaEntity.Percepciones != null)
 						{
-							bool flag220 = nominaEntity.Percepciones.TotalSueldos != 0.0m;
-							if (flag220)
+							if (nominaEntity.Percepciones.TotalSueldos != 0.0m)
 							{
 								num = nominaEntity.Percepciones.TotalSueldos;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag221 = nominaEntity.Percepciones.TotalSeparacionIndemnizacion != 0.0m;
-							if (flag221)
+							if (nominaEntity.Percepciones.TotalSeparacionIndemnizacion != 0.0m)
 							{
 								num = nominaEntity.Percepciones.TotalSeparacionIndemnizacion;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag222 = nominaEntity.Percepciones.TotalJubilacionPensionRetiro != 0.0m;
-							if (flag222)
+							if (nominaEntity.Percepciones.TotalJubilacionPensionRetiro != 0.0m)
 							{
 								num = nominaEntity.Percepciones.TotalJubilacionPensionRetiro;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -1511,23 +1289,19 @@ namespace CFDLib
 							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							num = nominaEntity.Percepciones.TotalExento;
 							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-							bool flag223 = nominaEntity.Percepciones.Percepciones != null && nominaEntity.Percepciones.Percepciones.Count > 0;
-							if (flag223)
+							if (nominaEntity.Percepciones.Percepciones != null && nominaEntity.Percepciones.Percepciones.Count > 0)
 							{
 								foreach (CFDLib.Entities.Complementos.Nomina12.PercepcionEntity percepcionEntity in nominaEntity.Percepciones.Percepciones)
 								{
-									bool flag224 = !string.IsNullOrEmpty(percepcionEntity.TipoPercepcion);
-									if (flag224)
+									if (!string.IsNullOrEmpty(percepcionEntity.TipoPercepcion))
 									{
 										this.AgregaMensaje(percepcionEntity.TipoPercepcion);
 									}
-									bool flag225 = !string.IsNullOrEmpty(percepcionEntity.Clave);
-									if (flag225)
+									if (!string.IsNullOrEmpty(percepcionEntity.Clave))
 									{
 										this.AgregaMensaje(percepcionEntity.Clave);
 									}
-									bool flag226 = !string.IsNullOrEmpty(percepcionEntity.Concepto);
-									if (flag226)
+									if (!string.IsNullOrEmpty(percepcionEntity.Concepto))
 									{
 										this.AgregaMensaje(percepcionEntity.Concepto);
 									}
@@ -1537,16 +1311,14 @@ namespace CFDLib
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									num = percepcionEntity.ImporteExento;
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-									bool flag227 = percepcionEntity.AccionesOTitulos != null;
-									if (flag227)
+									if (percepcionEntity.AccionesOTitulos != null)
 									{
 										num = percepcionEntity.AccionesOTitulos.ValorMercado;
 										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 										num = percepcionEntity.AccionesOTitulos.PrecioAlOtorgarse;
 										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
-									bool flag228 = percepcionEntity.HorasExtra != null && percepcionEntity.HorasExtra.Count > 0;
-									if (flag228)
+									if (percepcionEntity.HorasExtra != null && percepcionEntity.HorasExtra.Count > 0)
 									{
 										foreach (CFDLib.Entities.Complementos.Nomina12.HorasExtraEntity horasExtraEntity in percepcionEntity.HorasExtra)
 										{
@@ -1561,8 +1333,7 @@ namespace CFDLib
 									}
 								}
 							}
-							bool flag229 = nominaEntity.Percepciones.JubilacionPensionRetiro != null;
-							if (flag229)
+							if (nominaEntity.Percepciones.JubilacionPensionRetiro != null)
 							{
 								num = nominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -1575,8 +1346,7 @@ namespace CFDLib
 								num = nominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag230 = nominaEntity.Percepciones.SeparacionIndemnizacion != null;
-							if (flag230)
+							if (nominaEntity.Percepciones.SeparacionIndemnizacion != null)
 							{
 								num = nominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -1589,36 +1359,30 @@ namespace CFDLib
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
-						bool flag231 = nominaEntity.Deducciones != null;
-						if (flag231)
+						if (nominaEntity.Deducciones != null)
 						{
-							bool flag232 = nominaEntity.Deducciones.TotalOtrasDeducciones != 0.0m;
-							if (flag232)
+							if (nominaEntity.Deducciones.TotalOtrasDeducciones != 0.0m)
 							{
 								num = nominaEntity.Deducciones.TotalOtrasDeducciones;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag233 = nominaEntity.Deducciones.TotalImpuestosRetenidos != 0.0m;
-							if (flag233)
+							if (nominaEntity.Deducciones.TotalImpuestosRetenidos != 0.0m)
 							{
 								num = nominaEntity.Deducciones.TotalImpuestosRetenidos;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
-							bool flag234 = nominaEntity.Deducciones.Deducciones != null;
-							if (flag234)
+							if (nominaEntity.Deducciones.Deducciones != null)
 							{
 								foreach (CFDLib.Entities.Complementos.Nomina12.DeduccionEntity deduccionEntity in nominaEntity.Deducciones.Deducciones)
 								{
 									// TipoDeduccion and Importe are always written. Clave and
 									// Concepto are written only when non-empty.
 									this.AgregaMensaje(deduccionEntity.TipoDeduccion.ToString());
-									bool flag235 = !string.IsNullOrEmpty(deduccionEntity.Clave);
-									if (flag235)
+									if (!string.IsNullOrEmpty(deduccionEntity.Clave))
 									{
 										this.AgregaMensaje(deduccionEntity.Clave);
 									}
-									bool flag236 = !string.IsNullOrEmpty(deduccionEntity.Concepto);
-									if (flag236)
+									if (!string.IsNullOrEmpty(deduccionEntity.Concepto))
 									{
 										this.AgregaMensaje(deduccionEntity.Concepto);
 									}
@@ -1627,8 +1391,7 @@ namespace CFDLib
 								}
 							}
 						}
-						bool flag237 = nominaEntity.OtrosPagos != null && nominaEntity.OtrosPagos.Count > 0;
-						if (flag237)
+						if (nominaEntity.OtrosPagos != null && nominaEntity.OtrosPagos.Count > 0)
 						{
 							foreach (CFDLib.Entities.Complementos.Nomina12.OtroPagoEntity otroPagoEntity in nominaEntity.OtrosPagos)
 							{
@@ -1639,14 +1402,12 @@ namespace CFDLib
 								this.AgregaMensaje(otroPagoEntity.Concepto);
 								num = otroPagoEntity.Importe;
 								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								bool flag238 = otroPagoEntity.SubsidioAlEmpleo != null;
-								if (flag238)
+								if (otroPagoEntity.SubsidioAlEmpleo != null)
 								{
 									num = otroPagoEntity.SubsidioAlEmpleo.SubsidioCausado;
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
-								bool flag239 = otroPagoEntity.CompensacionSaldosAFavor != null;
-								if (flag239)
+								if (otroPagoEntity.CompensacionSaldosAFavor != null)
 								{
 									num = otroPagoEntity.CompensacionSaldosAFavor.SaldoAFavor;
 									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
@@ -1659,8 +1420,7 @@ namespace CFDLib
 								}
 							}
 						}
-						bool flag240 = nominaEntity.Incapacidades != null && nominaEntity.Incapacidades.Count > 0;
-						if (flag240)
+						if (nominaEntity.Incapacidades != null && nominaEntity.Incapacidades.Count > 0)
 						{
 							foreach (CFDLib.Entities.Complementos.Nomina12.IncapacidadEntity incapacidadEntity in nominaEntity.Incapacidades)
 							{
@@ -1672,17 +1432,14 @@ namespace CFDLib
 						}
 					}
 				}
-				bool flag241 = comprobante.Complemento != null && comprobante.Complemento.NotariosPublicos != null;
-				if (flag241)
+				if (comprobante.Complemento != null && comprobante.Complemento.NotariosPublicos != null)
 				{
 					CFDLib.Entities.NotariosPublicosEntity.NotariosPublicosEntity notariosPublicos = comprobante.Complemento.NotariosPublicos;
-					bool flag242 = !string.IsNullOrEmpty(notariosPublicos.Version);
-					if (flag242)
+					if (!string.IsNullOrEmpty(notariosPublicos.Version))
 					{
 						this.AgregaMensaje(notariosPublicos.Version);
 					}
-					bool flag243 = notariosPublicos.DescInmuebles != null;
-					if (flag243)
+					if (notariosPublicos.DescInmuebles != null)
 					{
 						foreach (CFDLib.Entities.NotariosPublicosEntity.DescInmueble descInmueble in notariosPublicos.DescInmuebles)
 						{
@@ -1701,8 +1458,7 @@ namespace CFDLib
 							this.AgregaMensaje(descInmueble.CodigoPostal);
 						}
 					}
-					bool flag244 = notariosPublicos.DatosOeracion != null;
-					if (flag244)
+					if (notariosPublicos.DatosOeracion != null)
 					{
 						this.AgregaMensaje(Convert.ToString(notariosPublicos.DatosOeracion.NumInstrumentoNotarial));
 						this.AgregaMensaje(notariosPublicos.DatosOeracion.FechaInstNotarial.ToString(h.a(1650513384)));
@@ -1713,22 +1469,19 @@ namespace CFDLib
 						num = notariosPublicos.DatosOeracion.IVA;
 						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
-					bool flag245 = notariosPublicos.DatosNotario != null;
-					if (flag245)
+					if (notariosPublicos.DatosNotario != null)
 					{
 						this.AgregaMensaje(notariosPublicos.DatosNotario.CURP);
 						this.AgregaMensaje(Convert.ToString(notariosPublicos.DatosNotario.NumNotaria));
 						this.AgregaMensaje(notariosPublicos.DatosNotario.EntidadFederativa);
 						this.AgregaMensaje(notariosPublicos.DatosNotario.Adscripcion);
 					}
-					bool flag246 = notariosPublicos.DatosEnajenante != null;
-					if (flag246)
+					if (notariosPublicos.DatosEnajenante != null)
 					{
 						// Seller and buyer fields are passed through unchecked, like the property
 						// fields. Each Porcentaje uses the money format.
 						this.AgregaMensaje(notariosPublicos.DatosEnajenante.CoproSocConyugalE);
-						bool flag247 = notariosPublicos.DatosEnajenante.DatosUnEnajenante != null;
-						if (flag247)
+						if (notariosPublicos.DatosEnajenante.DatosUnEnajenante != null)
 						{
 							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.Nombre);
 							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.ApellidoPaterno);
@@ -1736,8 +1489,7 @@ namespace CFDLib
 							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.RFC);
 							this.AgregaMensaje(notariosPublicos.DatosEnajenante.DatosUnEnajenante.CURP);
 						}
-						bool flag248 = notariosPublicos.DatosEnajenante.DatosEnajenanteCopSC != null;
-						if (flag248)
+						if (notariosPublicos.DatosEnajenante.DatosEnajenanteCopSC != null)
 						{
 							foreach (CFDLib.Entities.NotariosPublicosEntity.DatosEnajenanteCopSC datosEnajenanteCopSC in notariosPublicos.DatosEnajenante.DatosEnajenanteCopSC)
 							{
@@ -1751,12 +1503,10 @@ namespace CFDLib
 							}
 						}
 					}
-					bool flag249 = notariosPublicos.DatosAdquiriente != null;
-					if (flag249)
+					if (notariosPublicos.DatosAdquiriente != null)
 					{
 						this.AgregaMensaje(notariosPublicos.DatosAdquiriente.CoproSocConyugalE);
-						bool flag250 = notariosPublicos.DatosAdquiriente.DatosUnAdquiriente != null;
-						if (flag250)
+						if (notariosPublicos.DatosAdquiriente.DatosUnAdquiriente != null)
 						{
 							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.Nombre);
 							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.ApellidoPaterno);
@@ -1764,8 +1514,7 @@ namespace CFDLib
 							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.RFC);
 							this.AgregaMensaje(notariosPublicos.DatosAdquiriente.DatosUnAdquiriente.CURP);
 						}
-						bool flag251 = notariosPublicos.DatosAdquiriente.DatosAdquirientesCopSC != null;
-						if (flag251)
+						if (notariosPublicos.DatosAdquiriente.DatosAdquirientesCopSC != null)
 						{
 							foreach (CFDLib.Entities.NotariosPublicosEntity.DatosAdquirientesCopSC datosAdquirientesCopSC in notariosPublicos.DatosAdquiriente.DatosAdquirientesCopSC)
 							{
@@ -1780,76 +1529,62 @@ namespace CFDLib
 						}
 					}
 				}
-				bool flag252 = comprobante.Complemento != null && comprobante.Complemento.ServiciosParciales != null;
-				if (flag252)
+				if (comprobante.Complemento != null && comprobante.Complemento.ServiciosParciales != null)
 				{
 					foreach (CFDLib.Entities.Servicios_parciales_construccion.CLS_ServiciosParcialesEntity cls_ServiciosParcialesEntity in comprobante.Complemento.ServiciosParciales)
 					{
-						bool flag253 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Version);
-						if (flag253)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Version))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Version);
 						}
-						bool flag254 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.NumPerLicoAut);
-						if (flag254)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.NumPerLicoAut))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.NumPerLicoAut);
 						}
 						// Inmueble is dereferenced without a null check, so it must be set
 						// whenever a partial-services entry exists.
-						bool flag255 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Calle);
-						if (flag255)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Calle))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Calle);
 						}
-						bool flag256 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.NoExterior);
-						if (flag256)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.NoExterior))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.NoExterior);
 						}
-						bool flag257 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.NoInterior);
-						if (flag257)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.NoInterior))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.NoInterior);
 						}
-						bool flag258 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Colonia);
-						if (flag258)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Colonia))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Colonia);
 						}
-						bool flag259 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Localidad);
-						if (flag259)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Localidad))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Localidad);
 						}
-						bool flag260 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Referencia);
-						if (flag260)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Referencia))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Referencia);
 						}
-						bool flag261 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Municipio);
-						if (flag261)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Municipio))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Municipio);
 						}
-						bool flag262 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Estado);
-						if (flag262)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.Estado))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.Estado);
 						}
-						bool flag263 = !string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.CodigoPostal);
-						if (flag263)
+						if (!string.IsNullOrEmpty(cls_ServiciosParcialesEntity.Inmueble.CodigoPostal))
 						{
 							this.AgregaMensaje(cls_ServiciosParcialesEntity.Inmueble.CodigoPostal);
 						}
 					}
 				}
-				bool flag264 = comprobante.Complemento != null && comprobante.Complemento.VehiculoUsado != null;
-				if (flag264)
+				if (comprobante.Complemento != null && comprobante.Complemento.VehiculoUsado != null)
 				{
 					CFDLib.Entities.Complementos.VehiculoUsadoEntity vehiculoUsado = comprobante.Complemento.VehiculoUsado;
-					bool flag265 = !string.IsNullOrEmpty(vehiculoUsado.Version);
-					if (flag265)
+					if (!string.IsNullOrEmpty(vehiculoUsado.Version))
 					{
 						this.AgregaMensaje(vehiculoUsado.Version);
 					}
@@ -1859,69 +1594,57 @@ namespace CFDLib
 					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
 					num = vehiculoUsado.MontoEnajenacion;
 					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-					bool flag266 = !string.IsNullOrEmpty(vehiculoUsado.ClaveVehicular);
-					if (flag266)
+					if (!string.IsNullOrEmpty(vehiculoUsado.ClaveVehicular))
 					{
 						this.AgregaMensaje(vehiculoUsado.ClaveVehicular);
 					}
-					bool flag267 = !string.IsNullOrEmpty(vehiculoUsado.Marca);
-					if (flag267)
+					if (!string.IsNullOrEmpty(vehiculoUsado.Marca))
 					{
 						this.AgregaMensaje(vehiculoUsado.Marca);
 					}
-					bool flag268 = !string.IsNullOrEmpty(vehiculoUsado.Tipo);
-					if (flag268)
+					if (!string.IsNullOrEmpty(vehiculoUsado.Tipo))
 					{
 						this.AgregaMensaje(vehiculoUsado.Tipo);
 					}
-					bool flag269 = !string.IsNullOrEmpty(vehiculoUsado.Modelo);
-					if (flag269)
+					if (!string.IsNullOrEmpty(vehiculoUsado.Modelo))
 					{
 						this.AgregaMensaje(vehiculoUsado.Modelo);
 					}
-					bool flag270 = !string.IsNullOrEmpty(vehiculoUsado.NumeroMotor);
-					if (flag270)
+					if (!string.IsNullOrEmpty(vehiculoUsado.NumeroMotor))
 					{
 						this.AgregaMensaje(vehiculoUsado.NumeroMotor);
 					}
-					bool flag271 = !string.IsNullOrEmpty(vehiculoUsado.NumeroSerie);
-					if (flag271)
+					if (!string.IsNullOrEmpty(vehiculoUsado.NumeroSerie))
 					{
 						this.AgregaMensaje(vehiculoUsado.NumeroSerie);
 					}
-					bool flag272 = !string.IsNullOrEmpty(vehiculoUsado.NIV);
-					if (flag272)
+					if (!string.IsNullOrEmpty(vehiculoUsado.NIV))
 					{
 						this.AgregaMensaje(vehiculoUsado.NIV);
 					}
 					num = vehiculoUsado.Valor;
 					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-					bool flag273 = !string.IsNullOrEmpty(vehiculoUsado.AduanaNumero);
 					// AduanaFecha is written only inside this block, so the customs date appears
 					// only when AduanaNumero is non-empty. It is always written there, even if
 					// unset.
-					if (flag273)
+					if (!string.IsNullOrEmpty(vehiculoUsado.AduanaNumero))
 					{
-						bool flag274 = !string.IsNullOrEmpty(vehiculoUsado.AduanaNumero);
-						if (flag274)
+						if (!string.IsNullOrEmpty(vehiculoUsado.AduanaNumero))
 						{
 							this.AgregaMensaje(vehiculoUsado.AduanaNumero);
 						}
 						this.AgregaMensaje(vehiculoUsado.AduanaFecha.ToString(h.a(1650513384)));
-						bool flag275 = !string.IsNullOrEmpty(vehiculoUsado.Aduana);
-						if (flag275)
+						if (!string.IsNullOrEmpty(vehiculoUsado.Aduana))
 						{
 							this.AgregaMensaje(vehiculoUsado.Aduana);
 						}
 					}
 				}
-				bool flag276 = comprobante.Complemento != null && comprobante.Complemento.LeyendasFiscales != null && comprobante.Complemento.LeyendasFiscales.Leyendas != null && comprobante.Complemento.LeyendasFiscales.Leyendas.Count > 0;
-				if (flag276)
+				if (comprobante.Complemento != null && comprobante.Complemento.LeyendasFiscales != null && comprobante.Complemento.LeyendasFiscales.Leyendas != null && comprobante.Complemento.LeyendasFiscales.Leyendas.Count > 0)
 				{
 					// Version is trimmed before the empty check, so it must be non-null. A blank
 					// version is skipped.
-					bool flag277 = !string.IsNullOrEmpty(comprobante.Complemento.LeyendasFiscales.Version.Trim());
-					if (flag277)
+					if (!string.IsNullOrEmpty(comprobante.Complemento.LeyendasFiscales.Version.Trim()))
 					{
 						this.AgregaMensaje(comprobante.Complemento.LeyendasFiscales.Version.Trim());
 					}
@@ -1929,18 +1652,15 @@ namespace CFDLib
 					{
 						// Each legend field is trimmed before the check and when written. A
 						// whitespace-only value is treated as absent.
-						bool flag278 = cls_Leyenda.disposicionFiscal != null && !string.IsNullOrEmpty(cls_Leyenda.disposicionFiscal.Trim());
-						if (flag278)
+						if (cls_Leyenda.disposicionFiscal != null && !string.IsNullOrEmpty(cls_Leyenda.disposicionFiscal.Trim()))
 						{
 							this.AgregaMensaje(cls_Leyenda.disposicionFiscal.Trim());
 						}
-						bool flag279 = cls_Leyenda.norma != null && !string.IsNullOrEmpty(cls_Leyenda.norma.Trim());
-						if (flag279)
+						if (cls_Leyenda.norma != null && !string.IsNullOrEmpty(cls_Leyenda.norma.Trim()))
 						{
 							this.AgregaMensaje(cls_Leyenda.norma.Trim());
 						}
-						bool flag280 = cls_Leyenda.textoLeyenda != null && !string.IsNullOrEmpty(cls_Leyenda.textoLeyenda.Trim());
-						if (flag280)
+						if (cls_Leyenda.textoLeyenda != null && !string.IsNullOrEmpty(cls_Leyenda.textoLeyenda.Trim()))
 						{
 							this.AgregaMensaje(cls_Leyenda.textoLeyenda.Trim());
 						}
