@@ -23,7 +23,7 @@ namespace CFDLib
 				// CantidadDecimales changes every amount formatted with it, but not the fields
 				// that use fixed patterns such as h.a(1650518474) or h.a(1650513407).
 				string format = string.Format(h.a(1650513340), CantidadDecimales);
-				decimal num;
+				decimal importe;
 				// A fresh list is created on every call so fields from an earlier invoice never
 				// carry over. Because the list lives on the instance, two calls on the same
 				// instance must not overlap.
@@ -54,21 +54,21 @@ namespace CFDLib
 				// "0.00"). Otherwise the CantidadDecimales format applies.
 				if (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null)
 				{
-					num = comprobante.SubTotal;
-					this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
+					importe = comprobante.SubTotal;
+					this.AgregaMensaje(importe.ToString().Replace(h.a(1650513307), string.Empty));
 				}
 				else
 				{
-					num = comprobante.SubTotal;
-					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					importe = comprobante.SubTotal;
+					this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 				}
 				// Descuento appears only when it is above zero. Zero or negative values produce no
 				// field at all.
 				bool hasDescuento = comprobante.Descuento > 0.0m;
 				if (hasDescuento)
 				{
-					num = comprobante.Descuento;
-					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					importe = comprobante.Descuento;
+					this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 				}
 				this.AgregaMensaje(comprobante.Moneda.Trim());
 				bool hasTipoCambio = comprobante.TipoCambio > 0.0m;
@@ -77,19 +77,19 @@ namespace CFDLib
 					// A TipoCambio of exactly 1 uses the h.a(1650492300) pattern. Any other
 					// positive value uses h.a(1650518474). A zero or negative TipoCambio is
 					// omitted entirely.
-					this.AgregaMensaje((comprobante.TipoCambio == 1.0m) ? (num = comprobante.TipoCambio).ToString(h.a(1650492300)) : (num = comprobante.TipoCambio).ToString(h.a(1650518474)));
+					this.AgregaMensaje((comprobante.TipoCambio == 1.0m) ? (importe = comprobante.TipoCambio).ToString(h.a(1650492300)) : (importe = comprobante.TipoCambio).ToString(h.a(1650518474)));
 				}
 				// This is the same split as SubTotal: payments keep the decimal's own scale, and
 				// everything else uses the CantidadDecimales format.
 				if (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null)
 				{
-					num = comprobante.Total;
-					this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
+					importe = comprobante.Total;
+					this.AgregaMensaje(importe.ToString().Replace(h.a(1650513307), string.Empty));
 				}
 				else
 				{
-					num = comprobante.Total;
-					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					importe = comprobante.Total;
+					this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 				}
 				this.AgregaMensaje(comprobante.TipoDeComprobante);
 				// MetodoPago follows exactly the same exclusion as FormaPago, so the two fields
@@ -145,13 +145,13 @@ namespace CFDLib
 					// with Importe below, which stays unformatted only for payments.
 					if (comprobante.Complemento != null && (comprobante.Complemento.RecepcionPagos != null || comprobante.Complemento.NominaEntity12 != null))
 					{
-						num = concepto.Cantidad;
-						this.AgregaMensaje(num.ToString());
+						importe = concepto.Cantidad;
+						this.AgregaMensaje(importe.ToString());
 					}
 					else
 					{
-						num = concepto.Cantidad;
-						this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+						importe = concepto.Cantidad;
+						this.AgregaMensaje(importe.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 					}
 					this.AgregaMensaje(concepto.ClaveUnidad);
 					if (concepto.Unidad != null)
@@ -162,33 +162,33 @@ namespace CFDLib
 					// ValorUnitario follows the same payments-or-payroll rule as Cantidad.
 					if (comprobante.Complemento != null && (comprobante.Complemento.RecepcionPagos != null || comprobante.Complemento.NominaEntity12 != null))
 					{
-						num = concepto.ValorUnitario;
-						this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
+						importe = concepto.ValorUnitario;
+						this.AgregaMensaje(importe.ToString().Replace(h.a(1650513307), string.Empty));
 					}
 					else
 					{
-						num = concepto.ValorUnitario;
-						this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+						importe = concepto.ValorUnitario;
+						this.AgregaMensaje(importe.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 					}
 					// Only the payment supplement leaves Importe unformatted. Payroll invoices
 					// still format Importe with CantidadDecimales even though Cantidad and
 					// ValorUnitario are raw.
 					if (comprobante.Complemento != null && comprobante.Complemento.RecepcionPagos != null)
 					{
-						num = concepto.Importe;
-						this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
+						importe = concepto.Importe;
+						this.AgregaMensaje(importe.ToString().Replace(h.a(1650513307), string.Empty));
 					}
 					else
 					{
-						num = concepto.Importe;
-						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						importe = concepto.Importe;
+						this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					// Item Descuento uses the same rule: only a positive value is written.
 					bool hasDescuentoConcepto = concepto.Descuento > 0.0m;
 					if (hasDescuentoConcepto)
 					{
-						num = concepto.Descuento;
-						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						importe = concepto.Descuento;
+						this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					// Item taxes are skipped entirely for TipoDeComprobante h.a(1650491491), even
 					// if the item carries them. When Traslados or Retenciones is set, its inner
@@ -204,8 +204,8 @@ namespace CFDLib
 								// amount fields.
 								if (traslado.Base > 0.0m)
 								{
-									num = traslado.Base;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = traslado.Base;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 								this.AgregaMensaje(traslado.Impuesto);
 								this.AgregaMensaje(traslado.TipoFactor);
@@ -215,8 +215,8 @@ namespace CFDLib
 								// still written.
 								if (traslado.TasaOCuota > 0.0m || traslado.TipoFactor != h.a(1650492127))
 								{
-									num = traslado.TasaOCuota;
-									this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+									importe = traslado.TasaOCuota;
+									this.AgregaMensaje(importe.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 								}
 							// Importe is written when it is positive, or when TipoFactor equals
 							// h.a(1650492108) even if Importe is zero. The inner check still
@@ -225,8 +225,8 @@ namespace CFDLib
 								{
 									if (traslado.TipoFactor != h.a(1650492127))
 									{
-										num = traslado.Importe;
-										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										importe = traslado.Importe;
+										this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 								}
 							}
@@ -237,14 +237,14 @@ namespace CFDLib
 							{
 								// Retentions always write all five fields, including zero values.
 								// Unlike transfers, none is conditional.
-								num = retencion.Base;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = retencion.Base;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								this.AgregaMensaje(retencion.Impuesto);
 								this.AgregaMensaje(retencion.TipoFactor);
-								num = retencion.TasaOCuota;
-								this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
-								num = retencion.Importe;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = retencion.TasaOCuota;
+								this.AgregaMensaje(importe.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+								importe = retencion.Importe;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
@@ -376,8 +376,8 @@ namespace CFDLib
 									// Enum.GetName returns null for a value that is not a defined
 									// member.
 									this.AgregaMensaje(Enum.GetName(typeof(CFDLib.Enumerations.enumImpuestoRetencion), retencion2.Impuesto));
-									num = retencion2.Importe;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = retencion2.Importe;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 							if (porCuentadeTerceros.Impuestos.Traslados != null)
@@ -393,13 +393,13 @@ namespace CFDLib
 									// and zero amount are omitted.
 									if (traslado2.Tasa > 0.0m)
 									{
-										num = traslado2.Tasa;
-										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										importe = traslado2.Tasa;
+										this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 									if (traslado2.Importe > 0.0m)
 									{
-										num = traslado2.Importe;
-										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										importe = traslado2.Importe;
+										this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 								}
 							}
@@ -427,13 +427,13 @@ namespace CFDLib
 							// zero-priced part omits both.
 							if (parte2.ValorUnitario > 0.0m)
 							{
-								num = parte2.ValorUnitario;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = parte2.ValorUnitario;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (parte2.Importe > 0.0m)
 							{
-								num = parte2.Importe;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = parte2.Importe;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (parte2.InformacionAduanera != null && parte2.InformacionAduanera.Count > 0)
 							{
@@ -456,8 +456,8 @@ namespace CFDLib
 						foreach (CFDLib.Entities.Cfd33.Retencion retencion3 in comprobante.Impuestos.Retenciones.Retencion)
 						{
 							this.AgregaMensaje(retencion3.Impuesto);
-							num = retencion3.Importe;
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							importe = retencion3.Importe;
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 					}
 					// The retention total is written only when it is positive, while individual
@@ -465,8 +465,8 @@ namespace CFDLib
 					bool hasTotalRetenidos = comprobante.Impuestos.TotalImpuestosRetenidos > 0.0m;
 					if (hasTotalRetenidos)
 					{
-						num = comprobante.Impuestos.TotalImpuestosRetenidos;
-						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						importe = comprobante.Impuestos.TotalImpuestosRetenidos;
+						this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null)
 					{
@@ -479,11 +479,11 @@ namespace CFDLib
 							// Importe below is always written.
 							if (traslado3.TasaOCuota > 0.0m || traslado3.TipoFactor != h.a(1650492127))
 							{
-								num = traslado3.TasaOCuota;
-								this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
+								importe = traslado3.TasaOCuota;
+								this.AgregaMensaje(importe.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty));
 							}
-							num = traslado3.Importe;
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							importe = traslado3.Importe;
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 					}
 					// The transfer total is written whenever the transfer list is non-empty, even
@@ -491,8 +491,8 @@ namespace CFDLib
 					// positive value.
 					if (comprobante.Impuestos.Traslados != null && comprobante.Impuestos.Traslados.Traslado != null && comprobante.Impuestos.Traslados.Traslado.Count > 0)
 					{
-						num = comprobante.Impuestos.TotalImpuestosTraslados;
-						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						importe = comprobante.Impuestos.TotalImpuestosTraslados;
+						this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 				}
 				if (comprobante.Complemento != null && comprobante.Complemento.ImpuestosLocales != null)
@@ -651,13 +651,13 @@ namespace CFDLib
 							// value throws, and the exception reaches the caller through the catch
 							// below. Parsing "20.5" and formatting it gives the same value in the
 							// configured pattern.
-							num = Convert.ToDecimal(pago.TipoCambioP);
-							this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
+							importe = Convert.ToDecimal(pago.TipoCambioP);
+							this.AgregaMensaje(importe.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
 						}
 						if (!string.IsNullOrEmpty(pago.Monto))
 						{
-							num = Convert.ToDecimal(pago.Monto);
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+							importe = Convert.ToDecimal(pago.Monto);
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 						}
 						if (!string.IsNullOrEmpty(pago.NumOperacion))
 						{
@@ -721,8 +721,8 @@ namespace CFDLib
 								}
 								if (!string.IsNullOrEmpty(doctoRelacionado.TipoCambioDR))
 								{
-									num = Convert.ToDecimal(doctoRelacionado.TipoCambioDR);
-									this.AgregaMensaje(num.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
+									importe = Convert.ToDecimal(doctoRelacionado.TipoCambioDR);
+									this.AgregaMensaje(importe.ToString(h.a(1650518474)).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 								if (!string.IsNullOrEmpty(doctoRelacionado.MetodoDePagoDR))
 								{
@@ -736,18 +736,18 @@ namespace CFDLib
 								{
 									// ImpSaldoAnt, ImpPagado and ImpSaldoInsoluto are re-parsed
 									// and formatted with CantidadDecimales, then trimmed.
-									num = Convert.ToDecimal(doctoRelacionado.ImpSaldoAnt);
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+									importe = Convert.ToDecimal(doctoRelacionado.ImpSaldoAnt);
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 								if (!string.IsNullOrEmpty(doctoRelacionado.ImpPagado))
 								{
-									num = Convert.ToDecimal(doctoRelacionado.ImpPagado);
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+									importe = Convert.ToDecimal(doctoRelacionado.ImpPagado);
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 								if (!string.IsNullOrEmpty(doctoRelacionado.ImpSaldoInsoluto))
 								{
-									num = Convert.ToDecimal(doctoRelacionado.ImpSaldoInsoluto);
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
+									importe = Convert.ToDecimal(doctoRelacionado.ImpSaldoInsoluto);
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty).Trim());
 								}
 							}
 						}
@@ -859,12 +859,12 @@ namespace CFDLib
 						// non-zero, so its stored scale decides the digits.
 						if (cls_ComercioExteriorEntity.TipoCambioUSD != 0.0m)
 						{
-							num = cls_ComercioExteriorEntity.TipoCambioUSD;
-							this.AgregaMensaje(num.ToString());
+							importe = cls_ComercioExteriorEntity.TipoCambioUSD;
+							this.AgregaMensaje(importe.ToString());
 						}
 						// TotalUSD is always written with h.a(1650513407), even when zero.
-						num = cls_ComercioExteriorEntity.TotalUSD;
-						this.AgregaMensaje(num.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
+						importe = cls_ComercioExteriorEntity.TotalUSD;
+						this.AgregaMensaje(importe.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
 						// Emisor and its Domicilio are dereferenced unconditionally, so both must
 						// be non-null. The same applies to Receptor, Destinatario, their
 						// Domicilio, Mercancias and each DescripcionesEspecificas.
@@ -1032,8 +1032,8 @@ namespace CFDLib
 							// h.a(1650513407).
 							if (cls_Mercancia.CantidadAduana != 0.0m)
 							{
-								num = cls_Mercancia.CantidadAduana;
-								this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty).Trim());
+								importe = cls_Mercancia.CantidadAduana;
+								this.AgregaMensaje(importe.ToString().Replace(h.a(1650513307), string.Empty).Trim());
 							}
 							if (!string.IsNullOrEmpty(cls_Mercancia.UnidadAduana))
 							{
@@ -1041,11 +1041,11 @@ namespace CFDLib
 							}
 							if (cls_Mercancia.ValorUnitarioAduana != 0.0m)
 							{
-								num = cls_Mercancia.ValorUnitarioAduana;
-								this.AgregaMensaje(num.ToString());
+								importe = cls_Mercancia.ValorUnitarioAduana;
+								this.AgregaMensaje(importe.ToString());
 							}
-							num = cls_Mercancia.ValorDolares;
-							this.AgregaMensaje(num.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
+							importe = cls_Mercancia.ValorDolares;
+							this.AgregaMensaje(importe.ToString(h.a(1650513407)).Replace(h.a(1650513307), string.Empty).Trim());
 							foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_DescripcionEspecifica descripcionEspecifica in cls_Mercancia.DescripcionesEspecificas)
 							{
 								if (!string.IsNullOrEmpty(descripcionEspecifica.Marca))
@@ -1125,18 +1125,18 @@ namespace CFDLib
 						this.AgregaMensaje(nominaEntity.FechaPago.ToString(h.a(1650513384)));
 						this.AgregaMensaje(nominaEntity.FechaInicialPago.ToString(h.a(1650513384)));
 						this.AgregaMensaje(nominaEntity.FechaFinalPago.ToString(h.a(1650513384)));
-						num = nominaEntity.NumDiasPagados;
+						importe = nominaEntity.NumDiasPagados;
 						// Paid days use their own pattern h.a(1650513369), not the money format.
-						this.AgregaMensaje(num.ToString(h.a(1650513369)).Replace(h.a(1650513307), string.Empty));
+						this.AgregaMensaje(importe.ToString(h.a(1650513369)).Replace(h.a(1650513307), string.Empty));
 						if (nominaEntity.TotalPercepciones != 0.0m)
 						{
-							num = nominaEntity.TotalPercepciones;
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							importe = nominaEntity.TotalPercepciones;
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 						if (nominaEntity.TotalDeducciones != 0.0m)
 						{
-							num = nominaEntity.TotalDeducciones;
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							importe = nominaEntity.TotalDeducciones;
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 						// When TotalOtrosPagos is non-zero it is written. When it is zero, it is
 						// written only if there is exactly one OtroPago and its TipoOtroPago
@@ -1147,15 +1147,15 @@ namespace CFDLib
 						{
 							if (nominaEntity.TotalOtrosPagos != 0.0m)
 							{
-								num = nominaEntity.TotalOtrosPagos;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.TotalOtrosPagos;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							else
 							{
 								if (nominaEntity.OtrosPagos.Count == 1 && nominaEntity.OtrosPagos[0].TipoOtroPago == h.a(1650491907) && nominaEntity.TotalOtrosPagos == 0.0m)
 								{
-									num = nominaEntity.TotalOtrosPagos;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = nominaEntity.TotalOtrosPagos;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1181,8 +1181,8 @@ namespace CFDLib
 							}
 							// MontoRecursoPropio is always written once EntidadSNCF exists, even
 							// when zero.
-							num = nominaEntity.Emisor.EntidadSNCF.MontoRecursoPropio;
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							importe = nominaEntity.Emisor.EntidadSNCF.MontoRecursoPropio;
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 						}
 						if (nominaEntity.Receptor != null)
 						{
@@ -1247,13 +1247,13 @@ namespace CFDLib
 							}
 							if (nominaEntity.Receptor.SalarioBaseCotApor != 0.0m)
 							{
-								num = nominaEntity.Receptor.SalarioBaseCotApor;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Receptor.SalarioBaseCotApor;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (nominaEntity.Receptor.SalarioDiarioIntegrado != 0.0m)
 							{
-								num = nominaEntity.Receptor.SalarioDiarioIntegrado;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Receptor.SalarioDiarioIntegrado;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							this.AgregaMensaje(nominaEntity.Receptor.ClaveEntFed.ToString());
 							if (nominaEntity.Receptor.SubContrataciones != null && nominaEntity.Receptor.SubContrataciones.Count > 0)
@@ -1261,8 +1261,8 @@ namespace CFDLib
 								foreach (CFDLib.Entities.Complementos.Nomina12.SubContratacionEntity subContratacionEntity in nominaEntity.Receptor.SubContrataciones)
 								{
 									this.AgregaMensaje(subContratacionEntity.RfcLabora.ToString());
-									num = subContratacionEntity.PorcentajeTiempo;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = subContratacionEntity.PorcentajeTiempo;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1270,25 +1270,25 @@ namespace CFDLib
 						{
 							if (nominaEntity.Percepciones.TotalSueldos != 0.0m)
 							{
-								num = nominaEntity.Percepciones.TotalSueldos;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.TotalSueldos;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (nominaEntity.Percepciones.TotalSeparacionIndemnizacion != 0.0m)
 							{
-								num = nominaEntity.Percepciones.TotalSeparacionIndemnizacion;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.TotalSeparacionIndemnizacion;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (nominaEntity.Percepciones.TotalJubilacionPensionRetiro != 0.0m)
 							{
-								num = nominaEntity.Percepciones.TotalJubilacionPensionRetiro;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.TotalJubilacionPensionRetiro;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							// TotalGravado and TotalExento are always written, while the three
 							// preceding totals need a non-zero value.
-							num = nominaEntity.Percepciones.TotalGravado;
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-							num = nominaEntity.Percepciones.TotalExento;
-							this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+							importe = nominaEntity.Percepciones.TotalGravado;
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+							importe = nominaEntity.Percepciones.TotalExento;
+							this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							if (nominaEntity.Percepciones.Percepciones != null && nominaEntity.Percepciones.Percepciones.Count > 0)
 							{
 								foreach (CFDLib.Entities.Complementos.Nomina12.PercepcionEntity percepcionEntity in nominaEntity.Percepciones.Percepciones)
@@ -1307,16 +1307,16 @@ namespace CFDLib
 									}
 									// Each perception always writes both ImporteGravado and
 									// ImporteExento, zero included.
-									num = percepcionEntity.ImporteGravado;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-									num = percepcionEntity.ImporteExento;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = percepcionEntity.ImporteGravado;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = percepcionEntity.ImporteExento;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 									if (percepcionEntity.AccionesOTitulos != null)
 									{
-										num = percepcionEntity.AccionesOTitulos.ValorMercado;
-										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-										num = percepcionEntity.AccionesOTitulos.PrecioAlOtorgarse;
-										this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+										importe = percepcionEntity.AccionesOTitulos.ValorMercado;
+										this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+										importe = percepcionEntity.AccionesOTitulos.PrecioAlOtorgarse;
+										this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 									}
 									if (percepcionEntity.HorasExtra != null && percepcionEntity.HorasExtra.Count > 0)
 									{
@@ -1327,49 +1327,49 @@ namespace CFDLib
 											this.AgregaMensaje(horasExtraEntity.Dias.ToString().Replace(h.a(1650513307), string.Empty));
 											this.AgregaMensaje(horasExtraEntity.TipoHoras.ToString());
 											this.AgregaMensaje(horasExtraEntity.HorasExtra.ToString().Replace(h.a(1650513307), string.Empty));
-											num = horasExtraEntity.ImportePagado;
-											this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+											importe = horasExtraEntity.ImportePagado;
+											this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 										}
 									}
 								}
 							}
 							if (nominaEntity.Percepciones.JubilacionPensionRetiro != null)
 							{
-								num = nominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								num = nominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								num = nominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								num = nominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								num = nominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (nominaEntity.Percepciones.SeparacionIndemnizacion != null)
 							{
-								num = nominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								this.AgregaMensaje(nominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio.ToString().Replace(h.a(1650513307), string.Empty));
-								num = nominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								num = nominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-								num = nominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 						if (nominaEntity.Deducciones != null)
 						{
 							if (nominaEntity.Deducciones.TotalOtrasDeducciones != 0.0m)
 							{
-								num = nominaEntity.Deducciones.TotalOtrasDeducciones;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Deducciones.TotalOtrasDeducciones;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (nominaEntity.Deducciones.TotalImpuestosRetenidos != 0.0m)
 							{
-								num = nominaEntity.Deducciones.TotalImpuestosRetenidos;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = nominaEntity.Deducciones.TotalImpuestosRetenidos;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 							if (nominaEntity.Deducciones.Deducciones != null)
 							{
@@ -1386,8 +1386,8 @@ namespace CFDLib
 									{
 										this.AgregaMensaje(deduccionEntity.Concepto);
 									}
-									num = deduccionEntity.Importe;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = deduccionEntity.Importe;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1400,23 +1400,23 @@ namespace CFDLib
 								this.AgregaMensaje(otroPagoEntity.TipoOtroPago);
 								this.AgregaMensaje(otroPagoEntity.Clave);
 								this.AgregaMensaje(otroPagoEntity.Concepto);
-								num = otroPagoEntity.Importe;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = otroPagoEntity.Importe;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								if (otroPagoEntity.SubsidioAlEmpleo != null)
 								{
-									num = otroPagoEntity.SubsidioAlEmpleo.SubsidioCausado;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = otroPagoEntity.SubsidioAlEmpleo.SubsidioCausado;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 								if (otroPagoEntity.CompensacionSaldosAFavor != null)
 								{
-									num = otroPagoEntity.CompensacionSaldosAFavor.SaldoAFavor;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = otroPagoEntity.CompensacionSaldosAFavor.SaldoAFavor;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 									// Año is written as a plain number through the decimal's
 									// ToString, not the money format.
-									num = otroPagoEntity.CompensacionSaldosAFavor.Año;
-									this.AgregaMensaje(num.ToString().Replace(h.a(1650513307), string.Empty));
-									num = otroPagoEntity.CompensacionSaldosAFavor.RemanenteSalFav;
-									this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+									importe = otroPagoEntity.CompensacionSaldosAFavor.Año;
+									this.AgregaMensaje(importe.ToString().Replace(h.a(1650513307), string.Empty));
+									importe = otroPagoEntity.CompensacionSaldosAFavor.RemanenteSalFav;
+									this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 								}
 							}
 						}
@@ -1426,8 +1426,8 @@ namespace CFDLib
 							{
 								this.AgregaMensaje(incapacidadEntity.DiasIncapacidad.ToString().Replace(h.a(1650513307), string.Empty));
 								this.AgregaMensaje(incapacidadEntity.TipoIncapacidad.ToString());
-								num = incapacidadEntity.ImporteMonetario;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = incapacidadEntity.ImporteMonetario;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
@@ -1462,12 +1462,12 @@ namespace CFDLib
 					{
 						this.AgregaMensaje(Convert.ToString(notariosPublicos.DatosOeracion.NumInstrumentoNotarial));
 						this.AgregaMensaje(notariosPublicos.DatosOeracion.FechaInstNotarial.ToString(h.a(1650513384)));
-						num = notariosPublicos.DatosOeracion.MontoOperacion;
-						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-						num = notariosPublicos.DatosOeracion.Subtotal;
-						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-						num = notariosPublicos.DatosOeracion.IVA;
-						this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+						importe = notariosPublicos.DatosOeracion.MontoOperacion;
+						this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+						importe = notariosPublicos.DatosOeracion.Subtotal;
+						this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+						importe = notariosPublicos.DatosOeracion.IVA;
+						this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 					}
 					if (notariosPublicos.DatosNotario != null)
 					{
@@ -1498,8 +1498,8 @@ namespace CFDLib
 								this.AgregaMensaje(datosEnajenanteCopSC.ApellidoMaterno);
 								this.AgregaMensaje(datosEnajenanteCopSC.RFC);
 								this.AgregaMensaje(datosEnajenanteCopSC.CURP);
-								num = datosEnajenanteCopSC.Porcentaje;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = datosEnajenanteCopSC.Porcentaje;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
@@ -1523,8 +1523,8 @@ namespace CFDLib
 								this.AgregaMensaje(datosAdquirientesCopSC.ApellidoMaterno);
 								this.AgregaMensaje(datosAdquirientesCopSC.RFC);
 								this.AgregaMensaje(datosAdquirientesCopSC.CURP);
-								num = datosAdquirientesCopSC.Porcentaje;
-								this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+								importe = datosAdquirientesCopSC.Porcentaje;
+								this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 							}
 						}
 					}
@@ -1590,10 +1590,10 @@ namespace CFDLib
 					}
 					// Both acquisition and sale amounts, and later Valor, are always written, zero
 					// included.
-					num = vehiculoUsado.MontoAdquisicion;
-					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
-					num = vehiculoUsado.MontoEnajenacion;
-					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					importe = vehiculoUsado.MontoAdquisicion;
+					this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
+					importe = vehiculoUsado.MontoEnajenacion;
+					this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 					if (!string.IsNullOrEmpty(vehiculoUsado.ClaveVehicular))
 					{
 						this.AgregaMensaje(vehiculoUsado.ClaveVehicular);
@@ -1622,8 +1622,8 @@ namespace CFDLib
 					{
 						this.AgregaMensaje(vehiculoUsado.NIV);
 					}
-					num = vehiculoUsado.Valor;
-					this.AgregaMensaje(num.ToString(format).Replace(h.a(1650513307), string.Empty));
+					importe = vehiculoUsado.Valor;
+					this.AgregaMensaje(importe.ToString(format).Replace(h.a(1650513307), string.Empty));
 					// AduanaFecha is written only inside this block, so the customs date appears
 					// only when AduanaNumero is non-empty. It is always written there, even if
 					// unset.

@@ -95,7 +95,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
                 int dia = 0;
                 int mes = 0;
                 int anio = 0;
-                int num = 0;
+                int parte = 0;
 
                 // No date token found, so the whole input is read as a bare year: "2015" gives 1
                 // Jan 2015. A lone "-0001" also lands here and ends in the fallback.
@@ -110,20 +110,20 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
                     {
                         // At most four parts are examined, and any non-numeric part throws into
                         // the fallback.
-                        if (num > 3)
+                        if (parte > 3)
                             break;
                         if (dia == 0 && Convert.ToInt32(dt) <= 31 && Convert.ToInt32(dt) > 0)
                             dia = Convert.ToInt32(dt);
-                        else if (mes == 0 && Convert.ToInt32(dt) <= 12 && dia != 0 && num <= 3)
+                        else if (mes == 0 && Convert.ToInt32(dt) <= 12 && dia != 0 && parte <= 3)
                             mes = Convert.ToInt32(dt);
-                        else if (dia != 0 && mes == 0 && Convert.ToInt32(dt) > 12 && Convert.ToInt32(dt) <= 31 && num <= 3)
+                        else if (dia != 0 && mes == 0 && Convert.ToInt32(dt) > 12 && Convert.ToInt32(dt) <= 31 && parte <= 3)
                         {
                             mes = dia;
                             dia = Convert.ToInt32(dt);
                         }
-                        else if (dia != 0 && mes != 0 && Convert.ToInt32(dt) >= 1900 && num <= 3)
+                        else if (dia != 0 && mes != 0 && Convert.ToInt32(dt) >= 1900 && parte <= 3)
                             anio = Convert.ToInt32(dt);
-                        num++;
+                        parte++;
                     }
                 }
 
@@ -556,7 +556,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
                         // missing one reaches ToCombinedatatable as null and throws.
                         _dttmp = ToCombinedatatable(dtP, "RFC", DsFacturas.Tables[dtName], "Prov_RFC");
 
-                        int num = 0;
+                        int filasModulo = 0;
 
                         if (_dttmp.Rows.Count > 0)
                         {
@@ -564,8 +564,8 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
                             // row matches the upper-cased module, the whole combined table is
                             // exported instead.
                             DataRow[] filaCorporativo = _dttmp.Select("AP_MODULO = '" + Modulo.ToUpper().Replace("'", "''") + "'");
-                            num = filaCorporativo.Length;
-                            if (num > 0)
+                            filasModulo = filaCorporativo.Length;
+                            if (filasModulo > 0)
                             {
                                 dtResult = filaCorporativo.CopyToDataTable();
                                 // The combined table must contain a RowError column, since Remove
@@ -584,7 +584,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Funciones
                             dtResult.Columns.Remove("RowError");
                         }
 
-                        if (num > 0)
+                        if (filasModulo > 0)
                             ws.Cell(1, 1).InsertTable(dtResult);
                         else
                             ws.Cell(1, 1).InsertTable(dtResult);

@@ -333,10 +333,10 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.Service
                 // Solicitud_BAL may be the missing handler that threw above; it then counts as no
                 // SAT requests, so the request is stopped.
                 List<CLS_SolicitudInfo> lstSolicitudSAT = Solicitud_BAL?.GetSolicitudesSATByIdUsuario(SolicitudUsuario.IdInterno);
-                int num = lstSolicitudSAT?.Count ?? 0;
+                int solicitudesSAT = lstSolicitudSAT?.Count ?? 0;
                 // The request is stopped only when no SAT requests were created yet, or when it is
                 // a check. If SAT requests already exist, it keeps its current status.
-                if (num == 0 || SolicitudUsuario.IsACheck)
+                if (solicitudesSAT == 0 || SolicitudUsuario.IsACheck)
                 {
                     CLS_SolicitudUsuario_Info SolicitudUsuarioCentralInfo = CentralSolicitudUsuario_BAL.GetEntityObjectByIdInterno(SolicitudUsuario.IdInterno);
                     CLS_SolicitudUsuario_Info SolicitudUsuarioInfo = ProjectSolicitudUsuario_BAL.GetEntityObjectByIdInterno(SolicitudUsuario.IdInterno);
