@@ -1564,29 +1564,29 @@ Public Class CLS_DashBoard
             If DashBoard IsNot Nothing Then
 
                 Dim updtCLS_DashBoard As New CLS_DashBoard
-                Dim cLS_DashBoardsEntity As New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_EFCONF20
+                Dim criteria As New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_EFCONF20
 
                 With DashBoard
 
-                    If .ConfigurationTable.Trim.ToUpper <> updtCLS_DashBoard.ConfigurationTable.Trim.ToUpper Then cLS_DashBoardsEntity.NomRep20 = .ConfigurationTable
-                    If .DetailsBookId <> updtCLS_DashBoard.DetailsBookId Then cLS_DashBoardsEntity.BloqDet20 = .DetailsBookId
-                    If .DetailViewId <> updtCLS_DashBoard.DetailViewId Then cLS_DashBoardsEntity.VistaDet20 = .DetailViewId
-                    If .DocumentIdColumnName.Trim.ToUpper <> updtCLS_DashBoard.DocumentIdColumnName.Trim.ToUpper Then cLS_DashBoardsEntity.ColNumDoc20 = .DocumentIdColumnName
-                    If .ExcelPath.Trim.ToUpper <> updtCLS_DashBoard.ExcelPath.Trim.ToUpper Then cLS_DashBoardsEntity.RutaXls20 = .ExcelPath
-                    If .FormattedXlsFullPath.Trim.ToUpper <> updtCLS_DashBoard.FormattedXlsFullPath.Trim.ToUpper Then cLS_DashBoardsEntity.XlsFormateado20 = .FormattedXlsFullPath
-                    If .Id <> updtCLS_DashBoard.Id Then cLS_DashBoardsEntity.Id = .Id
-                    If .Name.Trim.ToUpper <> updtCLS_DashBoard.Name.Trim.ToUpper Then cLS_DashBoardsEntity.Nombre20 = .Name
-                    If .ParentId <> updtCLS_DashBoard.ParentId Then cLS_DashBoardsEntity.Menu20 = .ParentId
-                    If .StoredProcedureName.Trim.ToUpper <> updtCLS_DashBoard.StoredProcedureName.Trim.ToUpper Then cLS_DashBoardsEntity.Procedure20 = .StoredProcedureName
-                    If .WorkSpaceId <> updtCLS_DashBoard.WorkSpaceId Then cLS_DashBoardsEntity.Cvebloq20 = .WorkSpaceId
-                    If .MenuType <> updtCLS_DashBoard.MenuType Then cLS_DashBoardsEntity.ForRep20 = CStr(IIf(.MenuType = eMenuType.Menu, "MENU", "REP"))
+                    If .ConfigurationTable.Trim.ToUpper <> updtCLS_DashBoard.ConfigurationTable.Trim.ToUpper Then criteria.NomRep20 = .ConfigurationTable
+                    If .DetailsBookId <> updtCLS_DashBoard.DetailsBookId Then criteria.BloqDet20 = .DetailsBookId
+                    If .DetailViewId <> updtCLS_DashBoard.DetailViewId Then criteria.VistaDet20 = .DetailViewId
+                    If .DocumentIdColumnName.Trim.ToUpper <> updtCLS_DashBoard.DocumentIdColumnName.Trim.ToUpper Then criteria.ColNumDoc20 = .DocumentIdColumnName
+                    If .ExcelPath.Trim.ToUpper <> updtCLS_DashBoard.ExcelPath.Trim.ToUpper Then criteria.RutaXls20 = .ExcelPath
+                    If .FormattedXlsFullPath.Trim.ToUpper <> updtCLS_DashBoard.FormattedXlsFullPath.Trim.ToUpper Then criteria.XlsFormateado20 = .FormattedXlsFullPath
+                    If .Id <> updtCLS_DashBoard.Id Then criteria.Id = .Id
+                    If .Name.Trim.ToUpper <> updtCLS_DashBoard.Name.Trim.ToUpper Then criteria.Nombre20 = .Name
+                    If .ParentId <> updtCLS_DashBoard.ParentId Then criteria.Menu20 = .ParentId
+                    If .StoredProcedureName.Trim.ToUpper <> updtCLS_DashBoard.StoredProcedureName.Trim.ToUpper Then criteria.Procedure20 = .StoredProcedureName
+                    If .WorkSpaceId <> updtCLS_DashBoard.WorkSpaceId Then criteria.Cvebloq20 = .WorkSpaceId
+                    If .MenuType <> updtCLS_DashBoard.MenuType Then criteria.ForRep20 = CStr(IIf(.MenuType = eMenuType.Menu, "MENU", "REP"))
                     ' Status and menu type are written back as "ACTIVO"/"ELIMINADO" and
                     ' "MENU"/"REP". Load matches these values case-insensitively.
-                    If .Status <> updtCLS_DashBoard.Status Then cLS_DashBoardsEntity.Estatus = CStr(IIf(.Status = eStatus.Active, "ACTIVO", "ELIMINADO"))
+                    If .Status <> updtCLS_DashBoard.Status Then criteria.Estatus = CStr(IIf(.Status = eStatus.Active, "ACTIVO", "ELIMINADO"))
 
                 End With
 
-                Dim sourceFormulas As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_EFCONF20) = CLS_EFCONF20.FindBy(cLS_DashBoardsEntity)
+                Dim sourceFormulas As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_EFCONF20) = CLS_EFCONF20.FindBy(criteria)
                 If (sourceFormulas IsNot Nothing) Then
                     If (sourceFormulas.Count > 0) Then
                         FindCLS_DashBoards = New List(Of CLS_DashBoard)
