@@ -162,7 +162,7 @@ Partial Public Class CLS_OperacionDAO
         End Try
     End Function
 
-    Public Function ValidarUUIDEnTMP(ByVal uUID As String, SerieBookId As Integer) As Boolean
+    Public Function ValidarUUIDEnTMP(ByVal uuid As String, SerieBookId As Integer) As Boolean
         Dim response As Boolean = False
 
         Dim sbCommand As New StringBuilder
@@ -173,7 +173,7 @@ Partial Public Class CLS_OperacionDAO
             Dim Libro As String = DtLibro
 
 
-            sbCommand.AppendFormat(sql.validateLabel3, Libro, SQL_SCHEMA.OPERACION.LABEL3, Replace(uUID, "'", "''"))
+            sbCommand.AppendFormat(sql.validateLabel3, Libro, SQL_SCHEMA.OPERACION.LABEL3, Replace(uuid, "'", "''"))
 
 
             If ExecuteDatatable(sbCommand.ToString, Nothing, Nothing).Rows.Count() = 0 Then
