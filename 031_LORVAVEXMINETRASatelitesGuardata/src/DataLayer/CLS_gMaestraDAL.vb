@@ -174,10 +174,10 @@ Namespace DataLayer
         ''' </summary>
         Public Function GetEntityObjectsbyMesAñoNewSP(Mes As String, Anio As Integer, IncludeXML As Boolean, USUARIO As String, pFrom As Date, pTo As Date, pPorFechas As Boolean, pPagina As Integer, pRows As Integer, Origen As String, AgrupacionIdList As List(Of Integer), IsCancelledVisible As Boolean, ByRef BackgroundCallBack As CLS_BackgroundCallBack, pRFCReceptor As String, pRFCEmisor As String, pUUID As String) As List(Of CLS_gMaestraInfo)
             Try
-                Dim cLS_ As CLS_MAESTRA = New CLS_MAESTRA With {.ConnectionString = ConnectionString}
+                Dim maestra As CLS_MAESTRA = New CLS_MAESTRA With {.ConnectionString = ConnectionString}
 
 
-                HeaderTableName = cLS_.GetHeaderTableName(BookName)
+                HeaderTableName = maestra.GetHeaderTableName(BookName)
                 If Not String.IsNullOrEmpty(HeaderTableName) Then
 
                     Dim dtOrigen As DataTable = New DataTable()
