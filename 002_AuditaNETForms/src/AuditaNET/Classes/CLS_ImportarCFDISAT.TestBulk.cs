@@ -58,16 +58,16 @@ namespace AuditaNET.Classes
                 // status and message calls.
                 SesionId = 10;
                 ConnectionString = GLOBAL.CONFIG.SystemConnectionString;
-                CLS_SATProcess_DAL cLS_SATProcess_DAL = new CLS_SATProcess_DAL();
-                CLS_BitacoraInfo cLS_BitacoraInfo = new CLS_BitacoraInfo();
-                CLS_gMaestraInfo cLS_gMaestraInfo = new CLS_gMaestraInfo();
-                CLS_gMaestraSAT_BAL cLS_gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
-                CLS_gMaestraSAT_DAL cLS_gMaestraSAT_DAL = new CLS_gMaestraSAT_DAL();
-                CLS_CompaniaBAL cLS_CompaniaBAL = new CLS_CompaniaBAL();
-                CLS_CompaniaInfo facturakInfo = cLS_CompaniaBAL.GetCompaniaInfo();
-                CLS_AddendaNumOrden_Info cLS_AddendaNumOrden_Info = new CLS_AddendaNumOrden_Info();
-                CLS_ValesDeDespensa_Info cLS_ValesDeDespensa_Info = new CLS_ValesDeDespensa_Info();
-                CLS_EstadoDeCuentaCombustibleInfo cLS_EstadoDeCuentaCombustibleInfo = new CLS_EstadoDeCuentaCombustibleInfo();
+                CLS_SATProcess_DAL satProcessDAL = new CLS_SATProcess_DAL();
+                CLS_BitacoraInfo bitacoraInfo = new CLS_BitacoraInfo();
+                CLS_gMaestraInfo maestraInfo = new CLS_gMaestraInfo();
+                CLS_gMaestraSAT_BAL maestraSatBAL = new CLS_gMaestraSAT_BAL();
+                CLS_gMaestraSAT_DAL maestraSatDAL = new CLS_gMaestraSAT_DAL();
+                CLS_CompaniaBAL companiaBAL = new CLS_CompaniaBAL();
+                CLS_CompaniaInfo facturakInfo = companiaBAL.GetCompaniaInfo();
+                CLS_AddendaNumOrden_Info addendaNumOrdenInfo = new CLS_AddendaNumOrden_Info();
+                CLS_ValesDeDespensa_Info valesDeDespensaInfo = new CLS_ValesDeDespensa_Info();
+                CLS_EstadoDeCuentaCombustibleInfo estadoDeCuentaCombustibleInfo = new CLS_EstadoDeCuentaCombustibleInfo();
                 ConfGeneralInfo = ConfGeneralBAL.GetGeneralConfigInfo();
                 // A folder left at its default relative name is rooted at
                 // Environment.CurrentDirectory; any other value is used as given. The session id
@@ -80,96 +80,96 @@ namespace AuditaNET.Classes
                 DirectoryInfo directoryInfo2 = new DirectoryInfo(FacturasRecibidasDir);
                 // The schemas are read once and reused on every attempt. The "2" variants are
                 // registered as the gComprobanteSATDET and ValesDeDespensaSATDET books.
-                DataTable tableSchema = cLS_gMaestraSAT_BAL.GetTableSchema("gMaestraSat", "1");
-                DataTable tableSchema2 = cLS_gMaestraSAT_BAL.GetTableSchema("gComprobanteSATENC", "1");
-                DataTable tableSchema3 = cLS_gMaestraSAT_BAL.GetTableSchema("gComprobanteSATENC", "2");
-                DataTable tableSchema4 = cLS_gMaestraSAT_BAL.GetTableSchema("Aud_ImpuestosTraslados", "1");
-                DataTable tableSchema5 = cLS_gMaestraSAT_BAL.GetTableSchema("Aud_ImpuestosRetenciones", "1");
-                DataTable tableSchema6 = cLS_gMaestraSAT_BAL.GetTableSchema("ComplementosPagosPagoSAT", "1");
-                DataTable tableSchema7 = cLS_gMaestraSAT_BAL.GetTableSchema("ComplementosPagosDoctoRelacionadoSAT", "1");
-                DataTable tableSchema8 = cLS_gMaestraSAT_BAL.GetTableSchema("ComplementosPagosImpuestosSAT", "1");
-                DataTable tableSchema9 = cLS_gMaestraSAT_BAL.GetTableSchema("ComplementosPagosTrasladoSAT", "1");
-                DataTable tableSchema10 = cLS_gMaestraSAT_BAL.GetTableSchema("ComplementosPagosRetencionSAT", "1");
-                DataTable tableSchema11 = cLS_gMaestraSAT_BAL.GetTableSchema("gBitacoraSAT", "1");
-                DataTable tableSchema12 = cLS_gMaestraSAT_BAL.GetTableSchema("gRecibosSAT", "1");
-                DataTable tableSchema13 = cLS_gMaestraSAT_BAL.GetTableSchema("ComercioExteriorSAT", "1");
-                DataTable tableSchema14 = cLS_gMaestraSAT_BAL.GetTableSchema("ComercioExteriorMercanciaSAT", "1");
-                DataTable tableSchema15 = cLS_gMaestraSAT_BAL.GetTableSchema("MercanciaDescripcionEspecificaSAT", "1");
-                DataTable tableSchema16 = cLS_gMaestraSAT_BAL.GetTableSchema("AddendaNumOrdenSAT", "1");
-                DataTable tableSchema17 = cLS_gMaestraSAT_BAL.GetTableSchema("ValesDeDespensaSAT", "1");
-                DataTable tableSchema18 = cLS_gMaestraSAT_BAL.GetTableSchema("ValesDeDespensaSAT", "2");
-                DataTable tableSchema19 = cLS_gMaestraSAT_BAL.GetTableSchema("Aud_ImpuestoProducto", "1");
-                DataTable tableSchema20 = cLS_gMaestraSAT_BAL.GetTableSchema("EstadoDeCuentaCombustibleSAT", "1");
+                DataTable tableSchema = maestraSatBAL.GetTableSchema("gMaestraSat", "1");
+                DataTable tableSchema2 = maestraSatBAL.GetTableSchema("gComprobanteSATENC", "1");
+                DataTable tableSchema3 = maestraSatBAL.GetTableSchema("gComprobanteSATENC", "2");
+                DataTable tableSchema4 = maestraSatBAL.GetTableSchema("Aud_ImpuestosTraslados", "1");
+                DataTable tableSchema5 = maestraSatBAL.GetTableSchema("Aud_ImpuestosRetenciones", "1");
+                DataTable tableSchema6 = maestraSatBAL.GetTableSchema("ComplementosPagosPagoSAT", "1");
+                DataTable tableSchema7 = maestraSatBAL.GetTableSchema("ComplementosPagosDoctoRelacionadoSAT", "1");
+                DataTable tableSchema8 = maestraSatBAL.GetTableSchema("ComplementosPagosImpuestosSAT", "1");
+                DataTable tableSchema9 = maestraSatBAL.GetTableSchema("ComplementosPagosTrasladoSAT", "1");
+                DataTable tableSchema10 = maestraSatBAL.GetTableSchema("ComplementosPagosRetencionSAT", "1");
+                DataTable tableSchema11 = maestraSatBAL.GetTableSchema("gBitacoraSAT", "1");
+                DataTable tableSchema12 = maestraSatBAL.GetTableSchema("gRecibosSAT", "1");
+                DataTable tableSchema13 = maestraSatBAL.GetTableSchema("ComercioExteriorSAT", "1");
+                DataTable tableSchema14 = maestraSatBAL.GetTableSchema("ComercioExteriorMercanciaSAT", "1");
+                DataTable tableSchema15 = maestraSatBAL.GetTableSchema("MercanciaDescripcionEspecificaSAT", "1");
+                DataTable tableSchema16 = maestraSatBAL.GetTableSchema("AddendaNumOrdenSAT", "1");
+                DataTable tableSchema17 = maestraSatBAL.GetTableSchema("ValesDeDespensaSAT", "1");
+                DataTable tableSchema18 = maestraSatBAL.GetTableSchema("ValesDeDespensaSAT", "2");
+                DataTable tableSchema19 = maestraSatBAL.GetTableSchema("Aud_ImpuestoProducto", "1");
+                DataTable tableSchema20 = maestraSatBAL.GetTableSchema("EstadoDeCuentaCombustibleSAT", "1");
                 // Each book lookup gives the DAL the id and table name it needs for building and
                 // inserting rows. This must happen before the first BuildDataSATBooks call.
-                CLS_Book cLS_Book = new CLS_Book();
-                CLS_BookInfo cLS_BookInfo = new CLS_BookInfo();
-                cLS_BookInfo = cLS_Book.GetBook("AddendaNumOrdenSAT");
-                cLS_SATProcess_DAL.Cve_numOrden = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.numOrdenTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("gMaestraSat");
-                cLS_SATProcess_DAL.Cve_Maestra = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.MaestraTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("gComprobanteSATENC");
-                cLS_SATProcess_DAL.Cve_Comprobante = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ComprobanteTableName = cLS_BookInfo.HeaderTableName;
-                cLS_SATProcess_DAL.ComprobanteDETTableName = cLS_BookInfo.DetailTableName;
-                cLS_BookInfo = cLS_Book.GetBook("Aud_ImpuestosTraslados");
-                cLS_SATProcess_DAL.Cve_ImpuestoTras = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ImpuestoTrasTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("Aud_ImpuestosRetenciones");
-                cLS_SATProcess_DAL.Cve_ImpuestoRet = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ImpuestoRetTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ComplementosPagosPagoSAT");
-                cLS_SATProcess_DAL.Cve_Pago = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.PagoTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ComplementosPagosDoctoRelacionadoSAT");
-                cLS_SATProcess_DAL.Cve_PagoDocto = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.PagoDoctoTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ComplementosPagosImpuestosSAT");
-                cLS_SATProcess_DAL.Cve_PagoImpuesto = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.PagoImpuestoTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ComplementosPagosTrasladoSAT");
-                cLS_SATProcess_DAL.Cve_PagoTras = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.PagoTrasTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ComplementosPagosRetencionSAT");
-                cLS_SATProcess_DAL.Cve_PagoRet = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.PagoRetTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("gRecibosSAT");
-                cLS_SATProcess_DAL.Cve_Recibo = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ReciboTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("gBitacoraSAT");
-                cLS_SATProcess_DAL.Cve_Bitacora = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.BitacoraTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ComercioExteriorSAT");
-                cLS_SATProcess_DAL.Cve_ComercioExteriorSAT = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ComercioExteriorSATTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ComercioExteriorMercanciaSAT");
-                cLS_SATProcess_DAL.Cve_ComercioExteriorMercanciaSAT = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ComercioExteriorMercanciaSATTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("MercanciaDescripcionEspecificaSAT");
-                cLS_SATProcess_DAL.Cve_MercanciaDescripcionEspecificaSAT = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.MercanciaDescripcionEspecificaSATTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("Aud_ImpuestoProducto");
-                cLS_SATProcess_DAL.Cve_ImpuestoProducto = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ImpuestoProductoTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("AddendaNumOrdenSAT");
-                cLS_SATProcess_DAL.Cve_numOrden = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.numOrdenTableName = cLS_BookInfo.HeaderTableName;
-                cLS_BookInfo = cLS_Book.GetBook("ValesDeDespensaSAT");
-                cLS_SATProcess_DAL.Cve_ValesDeDespensa = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ValesDeDespensaTableName = cLS_BookInfo.HeaderTableName;
+                CLS_Book bookBAL = new CLS_Book();
+                CLS_BookInfo bookInfo = new CLS_BookInfo();
+                bookInfo = bookBAL.GetBook("AddendaNumOrdenSAT");
+                satProcessDAL.Cve_numOrden = bookInfo.Id;
+                satProcessDAL.numOrdenTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("gMaestraSat");
+                satProcessDAL.Cve_Maestra = bookInfo.Id;
+                satProcessDAL.MaestraTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("gComprobanteSATENC");
+                satProcessDAL.Cve_Comprobante = bookInfo.Id;
+                satProcessDAL.ComprobanteTableName = bookInfo.HeaderTableName;
+                satProcessDAL.ComprobanteDETTableName = bookInfo.DetailTableName;
+                bookInfo = bookBAL.GetBook("Aud_ImpuestosTraslados");
+                satProcessDAL.Cve_ImpuestoTras = bookInfo.Id;
+                satProcessDAL.ImpuestoTrasTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("Aud_ImpuestosRetenciones");
+                satProcessDAL.Cve_ImpuestoRet = bookInfo.Id;
+                satProcessDAL.ImpuestoRetTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ComplementosPagosPagoSAT");
+                satProcessDAL.Cve_Pago = bookInfo.Id;
+                satProcessDAL.PagoTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ComplementosPagosDoctoRelacionadoSAT");
+                satProcessDAL.Cve_PagoDocto = bookInfo.Id;
+                satProcessDAL.PagoDoctoTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ComplementosPagosImpuestosSAT");
+                satProcessDAL.Cve_PagoImpuesto = bookInfo.Id;
+                satProcessDAL.PagoImpuestoTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ComplementosPagosTrasladoSAT");
+                satProcessDAL.Cve_PagoTras = bookInfo.Id;
+                satProcessDAL.PagoTrasTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ComplementosPagosRetencionSAT");
+                satProcessDAL.Cve_PagoRet = bookInfo.Id;
+                satProcessDAL.PagoRetTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("gRecibosSAT");
+                satProcessDAL.Cve_Recibo = bookInfo.Id;
+                satProcessDAL.ReciboTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("gBitacoraSAT");
+                satProcessDAL.Cve_Bitacora = bookInfo.Id;
+                satProcessDAL.BitacoraTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ComercioExteriorSAT");
+                satProcessDAL.Cve_ComercioExteriorSAT = bookInfo.Id;
+                satProcessDAL.ComercioExteriorSATTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ComercioExteriorMercanciaSAT");
+                satProcessDAL.Cve_ComercioExteriorMercanciaSAT = bookInfo.Id;
+                satProcessDAL.ComercioExteriorMercanciaSATTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("MercanciaDescripcionEspecificaSAT");
+                satProcessDAL.Cve_MercanciaDescripcionEspecificaSAT = bookInfo.Id;
+                satProcessDAL.MercanciaDescripcionEspecificaSATTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("Aud_ImpuestoProducto");
+                satProcessDAL.Cve_ImpuestoProducto = bookInfo.Id;
+                satProcessDAL.ImpuestoProductoTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("AddendaNumOrdenSAT");
+                satProcessDAL.Cve_numOrden = bookInfo.Id;
+                satProcessDAL.numOrdenTableName = bookInfo.HeaderTableName;
+                bookInfo = bookBAL.GetBook("ValesDeDespensaSAT");
+                satProcessDAL.Cve_ValesDeDespensa = bookInfo.Id;
+                satProcessDAL.ValesDeDespensaTableName = bookInfo.HeaderTableName;
                 // The vales header and detail share the same book id; only the table names differ.
-                cLS_SATProcess_DAL.Cve_ValesDeDespensaDET = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.ValesDeDespensaTableNameDET = cLS_BookInfo.DetailTableName;
-                cLS_BookInfo = cLS_Book.GetBook("EstadoDeCuentaCombustibleSAT");
-                cLS_SATProcess_DAL.Cve_EstadoDeCuentaCombustible = cLS_BookInfo.Id;
-                cLS_SATProcess_DAL.EstadoDeCuentaCombustibleTableName = cLS_BookInfo.HeaderTableName;
+                satProcessDAL.Cve_ValesDeDespensaDET = bookInfo.Id;
+                satProcessDAL.ValesDeDespensaTableNameDET = bookInfo.DetailTableName;
+                bookInfo = bookBAL.GetBook("EstadoDeCuentaCombustibleSAT");
+                satProcessDAL.Cve_EstadoDeCuentaCombustible = bookInfo.Id;
+                satProcessDAL.EstadoDeCuentaCombustibleTableName = bookInfo.HeaderTableName;
                 CargarStatusProcesos();
                 // Because this is always true, imported and duplicate files are never deleted at
                 // 593.
                 bool conservarArchivo = true;
-                InicializarBooksAdicionales(cLS_gMaestraSAT_BAL);
+                InicializarBooksAdicionales(maestraSatBAL);
                 List<string> uuidsImportados = new List<string>();
                 List<string> uuidsConError = new List<string>();
                 int numIntentos = 0;
@@ -178,46 +178,46 @@ namespace AuditaNET.Classes
                 {
                     // The books and every Id counter are rebuilt on each attempt, so a retry
                     // re-reads the file and starts again from empty books and NUM_DOC 0.
-                    cLS_SATProcess_DAL.BooksList = new List<CLS_SATProcess_DAL.SATBooks>();
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema, "gMaestraSat"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema2, "gComprobanteSATENC"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema3, "gComprobanteSATDET"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema4, "Aud_ImpuestosTraslados"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema5, "Aud_ImpuestosRetenciones"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema6, "ComplementosPagosPago"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema7, "ComplementosPagosDoctoRelacionado"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema8, "ComplementosPagosImpuestos"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema9, "ComplementosPagosTraslado"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema10, "ComplementosPagosRetencion"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema12, "gRecibosSAT"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema11, "gBitacoraSAT"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema13, "ComercioExteriorSAT"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema14, "ComercioExteriorMercanciaSAT"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema15, "MercanciaDescripcionEspecificaSAT"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema19, "Aud_ImpuestoProducto"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema16, "AddendaNumOrdenSAT"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema17, "ValesDeDespensaSAT"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema18, "ValesDeDespensaSATDET"));
-                    cLS_SATProcess_DAL.BooksList.Add(AddDTToProcess(tableSchema20, "EstadoDeCuentaCombustibleSAT"));
-                    cLS_SATProcess_DAL.IdMaestra = 0;
-                    cLS_SATProcess_DAL.IdComprobante = 0;
-                    cLS_SATProcess_DAL.IdImpuestoTras = 0;
-                    cLS_SATProcess_DAL.IdImpuestoRet = 0;
-                    cLS_SATProcess_DAL.IdPago = 0;
-                    cLS_SATProcess_DAL.IdPagoDocto = 0;
-                    cLS_SATProcess_DAL.IdPagoImpuesto = 0;
-                    cLS_SATProcess_DAL.IdPagoRet = 0;
-                    cLS_SATProcess_DAL.IdPagoTras = 0;
-                    cLS_SATProcess_DAL.IdRecibo = 0;
-                    cLS_SATProcess_DAL.IdBitacora = 0;
-                    cLS_SATProcess_DAL.IdComercioExteriorSAT = 0;
-                    cLS_SATProcess_DAL.IdComercioExteriorMercanciaSAT = 0;
-                    cLS_SATProcess_DAL.IdMercanciaDescripcionEspecificaSAT = 0;
-                    cLS_SATProcess_DAL.IdImpuestoProducto = 0;
-                    cLS_SATProcess_DAL.IdnumOrden = 0;
-                    cLS_SATProcess_DAL.IdValesDeDespensa = 0;
-                    cLS_SATProcess_DAL.IdValesDeDespensaDET = 0;
-                    cLS_SATProcess_DAL.IdEstadoDeCuentaCombustible = 0;
+                    satProcessDAL.BooksList = new List<CLS_SATProcess_DAL.SATBooks>();
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema, "gMaestraSat"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema2, "gComprobanteSATENC"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema3, "gComprobanteSATDET"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema4, "Aud_ImpuestosTraslados"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema5, "Aud_ImpuestosRetenciones"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema6, "ComplementosPagosPago"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema7, "ComplementosPagosDoctoRelacionado"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema8, "ComplementosPagosImpuestos"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema9, "ComplementosPagosTraslado"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema10, "ComplementosPagosRetencion"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema12, "gRecibosSAT"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema11, "gBitacoraSAT"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema13, "ComercioExteriorSAT"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema14, "ComercioExteriorMercanciaSAT"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema15, "MercanciaDescripcionEspecificaSAT"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema19, "Aud_ImpuestoProducto"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema16, "AddendaNumOrdenSAT"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema17, "ValesDeDespensaSAT"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema18, "ValesDeDespensaSATDET"));
+                    satProcessDAL.BooksList.Add(AddDTToProcess(tableSchema20, "EstadoDeCuentaCombustibleSAT"));
+                    satProcessDAL.IdMaestra = 0;
+                    satProcessDAL.IdComprobante = 0;
+                    satProcessDAL.IdImpuestoTras = 0;
+                    satProcessDAL.IdImpuestoRet = 0;
+                    satProcessDAL.IdPago = 0;
+                    satProcessDAL.IdPagoDocto = 0;
+                    satProcessDAL.IdPagoImpuesto = 0;
+                    satProcessDAL.IdPagoRet = 0;
+                    satProcessDAL.IdPagoTras = 0;
+                    satProcessDAL.IdRecibo = 0;
+                    satProcessDAL.IdBitacora = 0;
+                    satProcessDAL.IdComercioExteriorSAT = 0;
+                    satProcessDAL.IdComercioExteriorMercanciaSAT = 0;
+                    satProcessDAL.IdMercanciaDescripcionEspecificaSAT = 0;
+                    satProcessDAL.IdImpuestoProducto = 0;
+                    satProcessDAL.IdnumOrden = 0;
+                    satProcessDAL.IdValesDeDespensa = 0;
+                    satProcessDAL.IdValesDeDespensaDET = 0;
+                    satProcessDAL.IdEstadoDeCuentaCombustible = 0;
                     // Both lists are reset per attempt, so after the loop they reflect only the
                     // last attempt.
                     uuidsImportados = new List<string>();
@@ -235,13 +235,13 @@ namespace AuditaNET.Classes
                         bool archivoDescargado = true;
                         try
                         {
-                            CLS_IoXML_BAL cLS_IoXML_BAL = new CLS_IoXML_BAL();
-                            cLS_IoXML_BAL.FacturakInfo = facturakInfo;
-                            cLS_gMaestraInfo = new CLS_gMaestraInfo();
+                            CLS_IoXML_BAL versionXmlBAL = new CLS_IoXML_BAL();
+                            versionXmlBAL.FacturakInfo = facturakInfo;
+                            maestraInfo = new CLS_gMaestraInfo();
                             // The XML is read once to detect the version; the 3.x path reads it
                             // again at 234 after validation.
-                            cLS_gMaestraInfo.XML = cLS_IoXML_BAL.ReadTextFile(item, null);
-                            string versionComprobante = cLS_gMaestraSAT_BAL.GetVersionComprobante(cLS_gMaestraInfo.XML);
+                            maestraInfo.XML = versionXmlBAL.ReadTextFile(item, null);
+                            string versionComprobante = maestraSatBAL.GetVersionComprobante(maestraInfo.XML);
                             // The provisional UUID is the file name between the last '\' and the
                             // last '.', e.g. "C:\in\AB-12.xml" gives "AB-12". A name with no '.'
                             // makes the length negative and Substring throws. In that case
@@ -260,81 +260,81 @@ namespace AuditaNET.Classes
                                     // error-folder move and report the file as not imported.
                                     throw new Exception("Por error del SAT, el archivo no se descargó.");
                                 }
-                                if (cLS_SATProcess_DAL.ExistgMaestra(UUIDActivo))
+                                if (satProcessDAL.ExistgMaestra(UUIDActivo))
                                 {
                                     // The literal "El comprobante ya existe" is compared at 589,
                                     // 600 and 606. Those checks depend on StringLimit and
                                     // sqlEscape leaving this short message unchanged.
                                     throw new Exception("El comprobante ya existe");
                                 }
-                                cLS_BitacoraInfo = new CLS_BitacoraInfo();
-                                CLS_IoXML_BAL cLS_IoXML_BAL2 = new CLS_IoXML_BAL();
-                                cLS_IoXML_BAL2.FacturakInfo = facturakInfo;
+                                bitacoraInfo = new CLS_BitacoraInfo();
+                                CLS_IoXML_BAL comprobanteXmlBAL = new CLS_IoXML_BAL();
+                                comprobanteXmlBAL.FacturakInfo = facturakInfo;
                                 // When IsValid is false, nothing is built and no exception is
                                 // raised. mensajeError stays empty, so the file is treated as a
                                 // success in finally but adds no UUID.
-                                if (cLS_IoXML_BAL2.IsValid(item))
+                                if (comprobanteXmlBAL.IsValid(item))
                                 {
-                                    cLS_gMaestraInfo = new CLS_gMaestraInfo();
-                                    cLS_gMaestraInfo.XML = cLS_IoXML_BAL2.ReadTextFile(item, null);
+                                    maestraInfo = new CLS_gMaestraInfo();
+                                    maestraInfo.XML = comprobanteXmlBAL.ReadTextFile(item, null);
                                     // A base comprobante object is built first, and the
                                     // version-specific call below fills it in.
-                                    CLS_gComprobanteInfo cLS_gComprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(null, cLS_gMaestraInfo, 0);
+                                    CLS_gComprobanteInfo comprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(null, maestraInfo, 0);
                                     Cfdi33.Comprobante comprobante33 = new Cfdi33.Comprobante();
                                     LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante32 = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
-                                    string versionComprobante2 = cLS_gMaestraSAT_BAL.GetVersionComprobante(cLS_gMaestraInfo.XML);
+                                    string versionComprobante2 = maestraSatBAL.GetVersionComprobante(maestraInfo.XML);
                                     // Any version other than "3.3" reaching this branch is read as
                                     // 3.2; "4.0" never gets here.
                                     if (versionComprobante2 == "3.3")
                                     {
                                         comprobante33 = Cfdi33.Comprobante.LoadFromFile(item);
-                                        cLS_gMaestraInfo = cLS_IoXML_BAL2.GetXMLInfo3_3(cLS_gMaestraInfo, comprobante33, cLS_BitacoraInfo);
-                                        cLS_IoXML_BAL2.SetRetencionesLocales33(comprobante33);
-                                        cLS_gComprobanteInfo = cLS_IoXML_BAL2.CreategComprobanteObject3_3(cLS_gComprobanteInfo, comprobante33, item);
+                                        maestraInfo = comprobanteXmlBAL.GetXMLInfo3_3(maestraInfo, comprobante33, bitacoraInfo);
+                                        comprobanteXmlBAL.SetRetencionesLocales33(comprobante33);
+                                        comprobanteInfo = comprobanteXmlBAL.CreategComprobanteObject3_3(comprobanteInfo, comprobante33, item);
                                         // From here on, the UUID read from the XML replaces the
                                         // one taken from the file name. This is the value the
                                         // error copy, the log row and the status update use.
-                                        UUIDActivo = cLS_gMaestraInfo.uuid;
-                                        cLS_AddendaNumOrden_Info = GetAddendanumOrden(cLS_gMaestraInfo, cLS_AddendaNumOrden_Info);
-                                        cLS_ValesDeDespensa_Info = GetComplementoValesDeDespensa(cLS_gMaestraInfo);
+                                        UUIDActivo = maestraInfo.uuid;
+                                        addendaNumOrdenInfo = GetAddendanumOrden(maestraInfo, addendaNumOrdenInfo);
+                                        valesDeDespensaInfo = GetComplementoValesDeDespensa(maestraInfo);
                                         // The fuel statement is read only when enabled in the
                                         // configuration. A null result is signalled to the DAL
                                         // through IsNullEstadoDeCuentaCombustible.
                                         if (ConfGeneralInfo.EstadoDeCuentaCombustible)
                                         {
-                                            cLS_EstadoDeCuentaCombustibleInfo = GetEstadoDeCuentaCombustible(cLS_gMaestraInfo);
-                                            if (cLS_EstadoDeCuentaCombustibleInfo == null)
+                                            estadoDeCuentaCombustibleInfo = GetEstadoDeCuentaCombustible(maestraInfo);
+                                            if (estadoDeCuentaCombustibleInfo == null)
                                             {
-                                                cLS_SATProcess_DAL.IsNullEstadoDeCuentaCombustible = true;
+                                                satProcessDAL.IsNullEstadoDeCuentaCombustible = true;
                                             }
                                         }
                                     }
                                     else
                                     {
                                         comprobante32 = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante.LoadFromFile(item);
-                                        cLS_gMaestraInfo = cLS_IoXML_BAL2.GetXMLInfo(cLS_gMaestraInfo, comprobante32, cLS_BitacoraInfo);
-                                        cLS_IoXML_BAL2.SetImpuestoISH(ref cLS_gMaestraInfo, comprobante32);
-                                        cLS_gComprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(cLS_gComprobanteInfo, comprobante32, item);
-                                        UUIDActivo = cLS_gMaestraInfo.uuid;
-                                        cLS_AddendaNumOrden_Info = GetAddendanumOrden(cLS_gMaestraInfo, cLS_AddendaNumOrden_Info);
+                                        maestraInfo = comprobanteXmlBAL.GetXMLInfo(maestraInfo, comprobante32, bitacoraInfo);
+                                        comprobanteXmlBAL.SetImpuestoISH(ref maestraInfo, comprobante32);
+                                        comprobanteInfo = CLS_IoXML_BAL.CreategComprobanteObject(comprobanteInfo, comprobante32, item);
+                                        UUIDActivo = maestraInfo.uuid;
+                                        addendaNumOrdenInfo = GetAddendanumOrden(maestraInfo, addendaNumOrdenInfo);
                                         if (ConfGeneralInfo.EstadoDeCuentaCombustible)
                                         {
-                                            cLS_EstadoDeCuentaCombustibleInfo = GetEstadoDeCuentaCombustible(cLS_gMaestraInfo);
-                                            if (cLS_EstadoDeCuentaCombustibleInfo == null)
+                                            estadoDeCuentaCombustibleInfo = GetEstadoDeCuentaCombustible(maestraInfo);
+                                            if (estadoDeCuentaCombustibleInfo == null)
                                             {
-                                                cLS_SATProcess_DAL.IsNullEstadoDeCuentaCombustible = true;
+                                                satProcessDAL.IsNullEstadoDeCuentaCombustible = true;
                                             }
                                         }
                                     }
-                                    List<CLS_ImpuestosTrasladosInfo> impuestosTrasladados = cLS_IoXML_BAL2.GetImpuestosTrasladados();
-                                    List<CLS_ImpuestosRetencionesInfo> impuestosRetenidos = cLS_IoXML_BAL2.GetImpuestosRetenidos();
-                                    List<CLS_PagoSATInfo> pagos = cLS_IoXML_BAL2.GetPagos();
-                                    List<CLS_ComercioExteriorSATInfo> comercioExteriorList = cLS_IoXML_BAL2.GetComercioExteriorList();
+                                    List<CLS_ImpuestosTrasladosInfo> impuestosTrasladados = comprobanteXmlBAL.GetImpuestosTrasladados();
+                                    List<CLS_ImpuestosRetencionesInfo> impuestosRetenidos = comprobanteXmlBAL.GetImpuestosRetenidos();
+                                    List<CLS_PagoSATInfo> pagos = comprobanteXmlBAL.GetPagos();
+                                    List<CLS_ComercioExteriorSATInfo> comercioExteriorList = comprobanteXmlBAL.GetComercioExteriorList();
                                     // With no payments, the whole comprobante goes through a
                                     // single build call with the empty list.
                                     if (pagos.Count == 0)
                                     {
-                                        string errorBuild = cLS_SATProcess_DAL.BuildDataSATBooks(cLS_gMaestraInfo, cLS_gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, pagos, comercioExteriorList, cLS_AddendaNumOrden_Info, cLS_ValesDeDespensa_Info, cLS_EstadoDeCuentaCombustibleInfo);
+                                        string errorBuild = satProcessDAL.BuildDataSATBooks(maestraInfo, comprobanteInfo, impuestosTrasladados, impuestosRetenidos, pagos, comercioExteriorList, addendaNumOrdenInfo, valesDeDespensaInfo, estadoDeCuentaCombustibleInfo);
                                         if (!string.IsNullOrEmpty(errorBuild))
                                         {
                                             // A build error aborts this file: it is not added to
@@ -345,21 +345,21 @@ namespace AuditaNET.Classes
                                     }
                                     else
                                     {
-                                        string uuid = cLS_gMaestraInfo.uuid;
+                                        string uuid = maestraInfo.uuid;
                                         // A payments receipt gets one build per payment, each with
                                         // a one-payment list. The first keeps the UUID; later ones
                                         // get "-i", e.g. three payments on "ABC" give "ABC",
-                                        // "ABC-1", "ABC-2". Afterwards cLS_gMaestraInfo.uuid holds
+                                        // "ABC-1", "ABC-2". Afterwards maestraInfo.uuid holds
                                         // the last suffixed value, and the code below reads that.
                                         for (int i = 0; i < pagos.Count; i++)
                                         {
                                             List<CLS_PagoSATInfo> pagoActual = new List<CLS_PagoSATInfo> { pagos[i] };
                                             if (i > 0)
                                             {
-                                                cLS_gMaestraInfo.uuid = $"{uuid}-{i}";
-                                                cLS_gComprobanteInfo.UUID = $"{uuid}-{i}";
+                                                maestraInfo.uuid = $"{uuid}-{i}";
+                                                comprobanteInfo.UUID = $"{uuid}-{i}";
                                             }
-                                            string errorBuildPago = cLS_SATProcess_DAL.BuildDataSATBooks(cLS_gMaestraInfo, cLS_gComprobanteInfo, impuestosTrasladados, impuestosRetenidos, pagoActual, comercioExteriorList, cLS_AddendaNumOrden_Info, cLS_ValesDeDespensa_Info, cLS_EstadoDeCuentaCombustibleInfo);
+                                            string errorBuildPago = satProcessDAL.BuildDataSATBooks(maestraInfo, comprobanteInfo, impuestosTrasladados, impuestosRetenidos, pagoActual, comercioExteriorList, addendaNumOrdenInfo, valesDeDespensaInfo, estadoDeCuentaCombustibleInfo);
                                             if (!string.IsNullOrEmpty(errorBuildPago))
                                             {
                                                 throw new Exception(errorBuildPago);
@@ -368,9 +368,9 @@ namespace AuditaNET.Classes
                                     }
                                     // The nómina path runs only when Origen is exactly "Recibos de
                                     // Nómina", accent included.
-                                    if (cLS_gMaestraInfo.Origen == "Recibos de Nómina")
+                                    if (maestraInfo.Origen == "Recibos de Nómina")
                                     {
-                                        CLS_ReciboSAT_BAL cLS_ReciboSAT_BAL = new CLS_ReciboSAT_BAL();
+                                        CLS_ReciboSAT_BAL reciboSatBAL = new CLS_ReciboSAT_BAL();
                                         LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante comprobante = new LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante();
                                         // The receipt reader takes the 3.2 type, so a 3.3
                                         // comprobante is copied into one. The receiver address
@@ -438,12 +438,12 @@ namespace AuditaNET.Classes
                                             if (dataSet.Tables["Nomina"].Rows[0]["Version"].ToString() == "1.2")
                                             {
                                                 versionNomina = "1.2";
-                                                nominaDatasets = cLS_ReciboSAT_BAL.GetNomina12BookDataSet_List(item, comprobante, cLS_gMaestraInfo.uuid);
+                                                nominaDatasets = reciboSatBAL.GetNomina12BookDataSet_List(item, comprobante, maestraInfo.uuid);
                                             }
                                             else
                                             {
                                                 versionNomina = "1.1";
-                                                nominaDatasets = cLS_ReciboSAT_BAL.GetNominaBookDataSet_List(item, comprobante, cLS_gMaestraInfo.uuid);
+                                                nominaDatasets = reciboSatBAL.GetNominaBookDataSet_List(item, comprobante, maestraInfo.uuid);
                                             }
                                         }
                                         if (nominaDatasets.Count > 0)
@@ -464,7 +464,7 @@ namespace AuditaNET.Classes
                                                     // index 2 turns "ABCD" into "ABCD2". A key that
                                                     // doesn't contain the dash-free UUID is left
                                                     // unchanged.
-                                                    claveNomina = claveNomina.Replace(cLS_gMaestraInfo.uuid.Replace("-", ""), $"{cLS_gMaestraInfo.uuid.Replace("-", "")}{indiceNomina}");
+                                                    claveNomina = claveNomina.Replace(maestraInfo.uuid.Replace("-", ""), $"{maestraInfo.uuid.Replace("-", "")}{indiceNomina}");
                                                 }
                                                 string fechaPago = (nominaDataset.HeaderTable.Rows[0]["FechaPagoSAT"] != DBNull.Value) ? Convert.ToDateTime(nominaDataset.HeaderTable.Rows[0]["FechaPagoSAT"]).ToString("yyyy-MM-dd H:mm:ss") : string.Empty;
                                                 string periodicidadPago = (nominaDataset.HeaderTable.Rows[0]["PeriodicidadPagoSAT"] != DBNull.Value) ? nominaDataset.HeaderTable.Rows[0]["PeriodicidadPagoSAT"].ToString() : string.Empty;
@@ -477,9 +477,9 @@ namespace AuditaNET.Classes
                                                     // NUM_DOC comes from the receipt counter, which is
                                                     // bumped after each row so the next receipt gets the
                                                     // next number.
-                                                    reciboRow["NUM_DOC"] = cLS_SATProcess_DAL.IdRecibo;
-                                                    reciboRow["CVE_BLOQ"] = cLS_SATProcess_DAL.Cve_Recibo;
-                                                    reciboRow["ComprobanteBookIdSAT"] = cLS_SATProcess_DAL.Cve_Comprobante;
+                                                    reciboRow["NUM_DOC"] = satProcessDAL.IdRecibo;
+                                                    reciboRow["CVE_BLOQ"] = satProcessDAL.Cve_Recibo;
+                                                    reciboRow["ComprobanteBookIdSAT"] = satProcessDAL.Cve_Comprobante;
                                                     reciboRow["FHA_ALTA"] = DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
                                                     reciboRow["USUARIO"] = GLOBAL.gUsuario.Iniciales;
                                                     reciboRow["NUMDOCPADRE"] = 0;
@@ -494,7 +494,7 @@ namespace AuditaNET.Classes
                                                     // IdComprobante is already the id the new row will
                                                     // get. Example: after the build IdComprobante is 1,
                                                     // so nómina 0 uses 0 and nómina 1 uses 1.
-                                                    reciboRow["ComprobanteIdSAT"] = cLS_SATProcess_DAL.IdComprobante - ((indiceNomina == 0) ? 1 : 0);
+                                                    reciboRow["ComprobanteIdSAT"] = satProcessDAL.IdComprobante - ((indiceNomina == 0) ? 1 : 0);
                                                     reciboRow["TipoNominaSAT"] = ((row.Table.Columns.Contains("TipoNominaSAT")) ? row["TipoNominaSAT"] : DBNull.Value);
                                                     reciboRow["EmisorCurpSAT"] = ((row.Table.Columns.Contains("EmisorCurpSAT")) ? row["EmisorCurpSAT"] : DBNull.Value);
                                                     reciboRow["SindicalizadoSAT"] = ((row.Table.Columns.Contains("SindicalizadoSAT")) ? row["SindicalizadoSAT"] : DBNull.Value);
@@ -603,7 +603,7 @@ namespace AuditaNET.Classes
                                                     reciboRow["DeduccionImporteSAT"] = ((row.Table.Columns.Contains("DeduccionImporteSAT")) ? row["DeduccionImporteSAT"] : DBNull.Value);
                                                     reciboRow["ImporteMonetarioSAT"] = ((row.Table.Columns.Contains("ImporteMonetarioSAT")) ? row["ImporteMonetarioSAT"] : DBNull.Value);
                                                     tableSchema12.Rows.Add(reciboRow);
-                                                    cLS_SATProcess_DAL.IdRecibo++;
+                                                    satProcessDAL.IdRecibo++;
                                                 }
                                                 if (indiceNomina > 0)
                                                 {
@@ -616,75 +616,75 @@ namespace AuditaNET.Classes
                                                     // must be bumped right after its row is added, or
                                                     // the Rows[Id - 1] lookups below will hit the wrong
                                                     // row.
-                                                    cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows.Add(AddGenericRow(cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent, cLS_SATProcess_DAL.IdMaestra - 1));
-                                                    cLS_SATProcess_DAL.IdMaestra++;
-                                                    cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows.Add(AddGenericRow(cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent, cLS_SATProcess_DAL.IdComprobante - 1));
+                                                    satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows.Add(AddGenericRow(satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent, satProcessDAL.IdMaestra - 1));
+                                                    satProcessDAL.IdMaestra++;
+                                                    satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows.Add(AddGenericRow(satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent, satProcessDAL.IdComprobante - 1));
                                                     // This copies the detail rows of the previous
                                                     // comprobante (NUM_DOC = IdComprobante - 1) and
                                                     // re-keys each copy to the new comprobante id. For
                                                     // the third nómina onward, the source is the
                                                     // previous clone.
-                                                    foreach (DataRow detalleOriginal in cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Select($"NUM_DOC={cLS_SATProcess_DAL.IdComprobante - 1}"))
+                                                    foreach (DataRow detalleOriginal in satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Select($"NUM_DOC={satProcessDAL.IdComprobante - 1}"))
                                                     {
-                                                        DataRow detalleRow = cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.NewRow();
-                                                        foreach (DataColumn column in cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Columns)
+                                                        DataRow detalleRow = satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.NewRow();
+                                                        foreach (DataColumn column in satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Columns)
                                                         {
                                                             detalleRow[column.ColumnName] = detalleOriginal[column.ColumnName];
                                                         }
-                                                        cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Add(detalleRow);
-                                                        cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows[cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Count - 1].BeginEdit();
-                                                        cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows[cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Count - 1]["NUM_DOC"] = cLS_SATProcess_DAL.IdComprobante;
-                                                        cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows[cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Count - 1].EndEdit();
+                                                        satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Add(detalleRow);
+                                                        satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows[satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Count - 1].BeginEdit();
+                                                        satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows[satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Count - 1]["NUM_DOC"] = satProcessDAL.IdComprobante;
+                                                        satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows[satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATDET").DataContent.Rows.Count - 1].EndEdit();
                                                     }
-                                                    cLS_SATProcess_DAL.IdComprobante++;
+                                                    satProcessDAL.IdComprobante++;
                                                     // After the increment, IdComprobante - 1 is the
                                                     // cloned row. It is linked to the newest maestra row
                                                     // and given the UUID plus the nómina index, e.g.
                                                     // "ABC" becomes "ABC-1" for the second nómina.
-                                                    cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1].BeginEdit();
-                                                    cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1]["IdgMaestraSAT"] = cLS_SATProcess_DAL.IdMaestra - 1;
-                                                    cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1]["UUIDSAT"] = $"{cLS_gMaestraInfo.uuid}-{indiceNomina}";
-                                                    cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1].EndEdit();
+                                                    satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1].BeginEdit();
+                                                    satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1]["IdgMaestraSAT"] = satProcessDAL.IdMaestra - 1;
+                                                    satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1]["UUIDSAT"] = $"{maestraInfo.uuid}-{indiceNomina}";
+                                                    satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1].EndEdit();
                                                 }
                                                 // These values are written to the newest maestra and
                                                 // comprobante rows. For the first nómina these are
                                                 // the rows from BuildDataSATBooks; for later ones
                                                 // they are the clones made above.
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1].BeginEdit();
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["ClaveNominaSAT"] = claveNomina;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1].BeginEdit();
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["ClaveNominaSAT"] = claveNomina;
                                                 // TipoNominaSAT takes the first concept's
                                                 // description, so a nómina comprobante needs at
                                                 // least one concept.
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["TipoNominaSAT"] = comprobante.Conceptos[0].descripcion;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["FechaPagoSAT"] = fechaPago;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["PeriodicidadPagoSAT"] = periodicidadPago;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["TipoNominaSAT"] = comprobante.Conceptos[0].descripcion;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["FechaPagoSAT"] = fechaPago;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["PeriodicidadPagoSAT"] = periodicidadPago;
                                                 // The first nómina keeps the comprobante's own UUID;
                                                 // only the clones carry the "-index" suffix.
                                                 if (indiceNomina > 0)
                                                 {
-                                                    cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["UUIDSAT"] = $"{cLS_gMaestraInfo.uuid}-{indiceNomina}";
+                                                    satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["UUIDSAT"] = $"{maestraInfo.uuid}-{indiceNomina}";
                                                 }
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["TotalSAT"] = total;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["SubtotalSAT"] = subtotal;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1]["DescuentoSAT"] = descuento;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[cLS_SATProcess_DAL.IdMaestra - 1].EndEdit();
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1].BeginEdit();
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1]["TotalSAT"] = total;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1]["SubtotalSAT"] = subtotal;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1]["DescuentoSAT"] = descuento;
-                                                cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[cLS_SATProcess_DAL.IdComprobante - 1].EndEdit();
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["TotalSAT"] = total;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["SubtotalSAT"] = subtotal;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1]["DescuentoSAT"] = descuento;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gMaestraSat").DataContent.Rows[satProcessDAL.IdMaestra - 1].EndEdit();
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1].BeginEdit();
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1]["TotalSAT"] = total;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1]["SubtotalSAT"] = subtotal;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1]["DescuentoSAT"] = descuento;
+                                                satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gComprobanteSATENC").DataContent.Rows[satProcessDAL.IdComprobante - 1].EndEdit();
                                                 indiceNomina++;
                                             }
                                         }
                                     }
                                     uuidsImportados.Add(UUIDActivo);
-                                    CLS_AdditionalComponentsBAL cLS_AdditionalComponentsBAL = new CLS_AdditionalComponentsBAL();
+                                    CLS_AdditionalComponentsBAL additionalComponentsBAL = new CLS_AdditionalComponentsBAL();
                                     // A failure while filling the client, supplier, worker or
                                     // product datasets does not stop the import of the
                                     // comprobante.
                                     try
                                     {
-                                        cLS_AdditionalComponentsBAL.FillAdditionalBooks(cLS_gMaestraInfo.Origen, item, ref ClientsDataset, ref SuppliersDataset, ref TrabajadorDataset, ref ProductDataset, ref SupplierProductDataset, ref TrabajadorProductDataset);
+                                        additionalComponentsBAL.FillAdditionalBooks(maestraInfo.Origen, item, ref ClientsDataset, ref SuppliersDataset, ref TrabajadorDataset, ref ProductDataset, ref SupplierProductDataset, ref TrabajadorProductDataset);
                                     }
                                     catch (Exception)
                                     {
@@ -696,7 +696,7 @@ namespace AuditaNET.Classes
                             if (versionComprobante == "4.0")
                             {
                                 mensajeError = "Version CFDI 4.0";
-                                cLS_gMaestraInfo.uuid = UUIDActivo;
+                                maestraInfo.uuid = UUIDActivo;
                             }
                         }
                         catch (Exception ex)
@@ -761,16 +761,16 @@ namespace AuditaNET.Classes
                                 UpdateSATProcessCFDI(false, mensajeError, UUIDActivo);
                             }
                             // One log row is written per file per attempt, whatever the outcome.
-                            DataRow bitacoraRow = cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gBitacoraSAT").DataContent.NewRow();
-                            bitacoraRow["NUM_DOC"] = cLS_SATProcess_DAL.IdBitacora;
+                            DataRow bitacoraRow = satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gBitacoraSAT").DataContent.NewRow();
+                            bitacoraRow["NUM_DOC"] = satProcessDAL.IdBitacora;
                             if (string.IsNullOrEmpty(mensajeError))
                             {
                                 // A link to the maestra is set only on success and points to the
                                 // newest maestra row. With several payments or nóminas, that is
                                 // the last one built.
-                                bitacoraRow["IdgMaestraSAT"] = cLS_SATProcess_DAL.IdMaestra - 1;
+                                bitacoraRow["IdgMaestraSAT"] = satProcessDAL.IdMaestra - 1;
                             }
-                            bitacoraRow["CVE_BLOQ"] = cLS_SATProcess_DAL.Cve_Bitacora;
+                            bitacoraRow["CVE_BLOQ"] = satProcessDAL.Cve_Bitacora;
                             bitacoraRow["FHA_ALTA"] = DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
                             bitacoraRow["USUARIO"] = GLOBAL.gUsuario.Iniciales;
                             bitacoraRow["NUMDOCPADRE"] = 0;
@@ -778,21 +778,21 @@ namespace AuditaNET.Classes
                             bitacoraRow["CONT_ENC"] = 1;
                             bitacoraRow["FileNameSAT"] = $"{UUIDActivo}.xml";
                             bitacoraRow["FechaImportacionSAT"] = DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
-                            bitacoraRow["XMLSAT"] = ((cLS_gMaestraInfo != null && !string.IsNullOrEmpty(cLS_gMaestraInfo.XML)) ? cLS_gMaestraInfo.XML : "");
+                            bitacoraRow["XMLSAT"] = ((maestraInfo != null && !string.IsNullOrEmpty(maestraInfo.XML)) ? maestraInfo.XML : "");
                             bitacoraRow["FullFileNameSAT"] = item;
-                            bitacoraRow["OrigenSAT"] = (string.IsNullOrEmpty(cLS_gMaestraInfo.Origen) ? "Desconocido" : cLS_gMaestraInfo.Origen);
+                            bitacoraRow["OrigenSAT"] = (string.IsNullOrEmpty(maestraInfo.Origen) ? "Desconocido" : maestraInfo.Origen);
                             bitacoraRow["FechaDeEventoSAT"] = DateTime.Now.ToString("yyyy-MM-dd H:mm:ss");
                             bitacoraRow["gUsuarioSAT"] = GLOBAL.gUsuario.Login;
                             bitacoraRow["EventoSAT"] = "Importación";
-                            cLS_SATProcess_DAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gBitacoraSAT").DataContent.Rows.Add(bitacoraRow);
-                            cLS_SATProcess_DAL.IdBitacora++;
+                            satProcessDAL.BooksList.Find((CLS_SATProcess_DAL.SATBooks x) => x.BookName == "gBitacoraSAT").DataContent.Rows.Add(bitacoraRow);
+                            satProcessDAL.IdBitacora++;
                         }
                     }
                     // The insert runs only when a comprobante reached the books. When none did,
                     // the empty result ends the retry loop after this pass. A non-empty result is
                     // treated as a failure and repeats the whole attempt. That works because the
                     // file is never moved or deleted when it was imported.
-                    resultadoInsert = (uuidsImportados.Count > 0) ? cLS_SATProcess_DAL.InsertBooksSAT() : string.Empty;
+                    resultadoInsert = (uuidsImportados.Count > 0) ? satProcessDAL.InsertBooksSAT() : string.Empty;
                     // The master-data datasets are saved on every attempt, whatever the insert
                     // result, and only when the matching flag is on and rows exist. A failure here
                     // does not stop the retry loop.
