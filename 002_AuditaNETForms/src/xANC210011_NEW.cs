@@ -430,7 +430,7 @@ namespace AuditaNET.Forms
                 // window end returns to after each round.
                 newFinalDate = initialDate.AddDays(1).AddSeconds(-1);
                 Boolean termino = false;
-                CLS_SATBot cLS_SATBot = new CLS_SATBot();
+                CLS_SATBot satBot = new CLS_SATBot();
                 string tempUUID = "";
                 Boolean encontroRegistros = false;
 
@@ -515,7 +515,7 @@ namespace AuditaNET.Forms
                     {
                         //*Termina el While anterior cuando se termine la lista o se encuentre la cantidad máxima de registros*/
                         newInitialDate = newFinalDate;
-                        cLS_SATBot.getResultsDataTable(SATBrowser, TablaResultados);
+                        satBot.getResultsDataTable(SATBrowser, TablaResultados);
                         if (encontroRegistros)
                         {
                             if (this.NoDescargados == null)
@@ -663,7 +663,7 @@ namespace AuditaNET.Forms
                 newInitialDate = initialDate.AddDays(1).AddSeconds(-1);
                 newFinalDate = initialDate.AddDays(1).AddSeconds(-1);
                 Boolean termino = false;
-                CLS_SATBot cLS_SATBot = new CLS_SATBot();
+                CLS_SATBot satBot = new CLS_SATBot();
                 string tempUUID = "";
                 Boolean encontroRegistros = false;
                 do
@@ -743,7 +743,7 @@ namespace AuditaNET.Forms
                     {
                         //*Termina el While anterior cuando se termine la lista o se encuentre la cantidad máxima de registros*/
                         newInitialDate = newFinalDate;
-                        cLS_SATBot.getResultsDataTable(SATBrowser, TablaResultados);
+                        satBot.getResultsDataTable(SATBrowser, TablaResultados);
                         if (encontroRegistros)
                         {
                             if (this.NoDescargados == null)
@@ -1005,8 +1005,8 @@ namespace AuditaNET.Forms
             {
                 try
                 {
-                    CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
-                    cLS_MAESTRA.GetHeaderTableName("gComprobanteSATENC");
+                    CLS_MAESTRA maestra = new CLS_MAESTRA();
+                    maestra.GetHeaderTableName("gComprobanteSATENC");
                     if (!this.splashScreenManager1.IsSplashFormVisible)
                     {
                         this.splashScreenManager1.ShowWaitForm();
@@ -1017,17 +1017,17 @@ namespace AuditaNET.Forms
                     var bitacora_bal = new CLS_Bitacora_BAL();
                     var bitacora_info = new CLS_BitacoraInfo();
                     DirectoryInfo directoryInfo = new DirectoryInfo(folder);
-                    CLS_gMaestraSAT_BAL cLS_gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
-                    CLS_gComproanteSAT_BAL cLS_gComproanteSAT_BAL = new CLS_gComproanteSAT_BAL();
+                    CLS_gMaestraSAT_BAL maestraSatBAL = new CLS_gMaestraSAT_BAL();
+                    CLS_gComproanteSAT_BAL comprobanteSatBAL = new CLS_gComproanteSAT_BAL();
                     // The filter "1 > 2" is never true, so these datasets start with no rows.
                     // FillAdditionalBooks then fills them with the parties and products found in
                     // the imported XML, for the registration dialogs.
-                    this.ClientsDataset = new CLS_BookDataset("eClient", "1 > 2", null, cLS_gMaestraSAT_BAL.ConnectionString);
-                    this.SuppliersDataset = new CLS_BookDataset("eClient", "1 > 2", null, cLS_gMaestraSAT_BAL.ConnectionString);
-                    this.TrabajadorDataset = new CLS_BookDataset("eTrabajador", "1 > 2", null, cLS_gMaestraSAT_BAL.ConnectionString);
-                    this.ProductDataset = new CLS_BookDataset("eProduct", "1 > 2", null, cLS_gMaestraSAT_BAL.ConnectionString);
-                    this.SupplierProductDataset = new CLS_BookDataset("eProductSupplier", "1 > 2", null, cLS_gMaestraSAT_BAL.ConnectionString);
-                    this.TrabajadorProductDataset = new CLS_BookDataset("eProductTrabajador", "1 > 2", null, cLS_gMaestraSAT_BAL.ConnectionString);            
+                    this.ClientsDataset = new CLS_BookDataset("eClient", "1 > 2", null, maestraSatBAL.ConnectionString);
+                    this.SuppliersDataset = new CLS_BookDataset("eClient", "1 > 2", null, maestraSatBAL.ConnectionString);
+                    this.TrabajadorDataset = new CLS_BookDataset("eTrabajador", "1 > 2", null, maestraSatBAL.ConnectionString);
+                    this.ProductDataset = new CLS_BookDataset("eProduct", "1 > 2", null, maestraSatBAL.ConnectionString);
+                    this.SupplierProductDataset = new CLS_BookDataset("eProductSupplier", "1 > 2", null, maestraSatBAL.ConnectionString);
+                    this.TrabajadorProductDataset = new CLS_BookDataset("eProductTrabajador", "1 > 2", null, maestraSatBAL.ConnectionString);            
                     FileInfo[] files = directoryInfo.GetFiles("*.xml");
                     if (!this.TablaResultados.Columns.Contains("Importado"))
                     {
@@ -1047,15 +1047,15 @@ namespace AuditaNET.Forms
                         {
                             this.splashScreenManager1.SetWaitFormDescription(string.Format(" {0} de {1} comprobantes", archivoActual, files.Length));
                             Application.DoEvents();
-                            CLS_gMaestraInfo cLS_gMaestraInfo = new CLS_gMaestraInfo();
-                            cLS_gMaestraInfo = CLS_SATBot.GetgMaestraInfoFromData(cLS_gMaestraInfo, rows[0], generalConfig, CompanyInfo);
-                            cLS_gMaestraSAT_BAL.ImportComprobante(ref cLS_gMaestraInfo, ref bitacora_info, CompanyInfo, fi, rows[0]);
-                            CLS_AdditionalComponentsBAL cLS_AdditionalComponentsBAL = new CLS_AdditionalComponentsBAL();
+                            CLS_gMaestraInfo maestraInfo = new CLS_gMaestraInfo();
+                            maestraInfo = CLS_SATBot.GetgMaestraInfoFromData(maestraInfo, rows[0], generalConfig, CompanyInfo);
+                            maestraSatBAL.ImportComprobante(ref maestraInfo, ref bitacora_info, CompanyInfo, fi, rows[0]);
+                            CLS_AdditionalComponentsBAL additionalComponentsBAL = new CLS_AdditionalComponentsBAL();
                             // A failure while collecting registration data does not undo the
                             // import. It is only appended to the row's Resultado.
                             try
                             {
-                                cLS_AdditionalComponentsBAL.FillAdditionalBooks(cLS_gMaestraInfo.Origen, fi.FullName, ref this.ClientsDataset, ref this.SuppliersDataset, ref this.TrabajadorDataset, ref this.ProductDataset, ref this.SupplierProductDataset, ref this.TrabajadorProductDataset);
+                                additionalComponentsBAL.FillAdditionalBooks(maestraInfo.Origen, fi.FullName, ref this.ClientsDataset, ref this.SuppliersDataset, ref this.TrabajadorDataset, ref this.ProductDataset, ref this.SupplierProductDataset, ref this.TrabajadorProductDataset);
                             }
                             catch (Exception ex)
                             {
@@ -1066,9 +1066,9 @@ namespace AuditaNET.Forms
                             }
                             bitacora_info.FileName = fi.Name;
                             bitacora_info.FechaImportacion = DateTime.Now;
-                            bitacora_info.XML = (cLS_gMaestraInfo == null || string.IsNullOrEmpty(cLS_gMaestraInfo.XML)) ? "" : cLS_gMaestraInfo.XML;
+                            bitacora_info.XML = (maestraInfo == null || string.IsNullOrEmpty(maestraInfo.XML)) ? "" : maestraInfo.XML;
                             bitacora_info.FullFileName = fi.FullName;
-                            bitacora_info.Origen = (string.IsNullOrEmpty(cLS_gMaestraInfo.Origen)) ? "Desconocido" : cLS_gMaestraInfo.Origen;
+                            bitacora_info.Origen = (string.IsNullOrEmpty(maestraInfo.Origen)) ? "Desconocido" : maestraInfo.Origen;
                             bitacora_info.FechaDeEvento = DateTime.Now;
                             bitacora_info.Usuario = gUsuario.Login;
                             bitacora_info.Evento = "Importación";
@@ -1140,29 +1140,29 @@ namespace AuditaNET.Forms
                 this.splashScreenManager1.SetWaitFormDescription("");
                 if (this.FaltantesSAT != null && this.FaltantesSAT.Rows.Count > 0)
                 {
-                    CLS_gMaestraSAT_BAL cLS_gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
+                    CLS_gMaestraSAT_BAL maestraSatBAL = new CLS_gMaestraSAT_BAL();
                     foreach (DataRow dr in this.FaltantesSAT.Rows)
                     {
-                        if (cLS_gMaestraSAT_BAL.ExistComprobante(dr["UUID"].ToString()))
+                        if (maestraSatBAL.ExistComprobante(dr["UUID"].ToString()))
                         {
-                            CLS_gMaestraInfo cLS_gMaestraInfo = cLS_gMaestraSAT_BAL.GetEntityObjectsByUUID(dr["UUID"].ToString(), new CLS_gMaestraSATFieldNames());
-                            cLS_gMaestraInfo.Cancelado = true;
-                            cLS_gMaestraSAT_BAL.Save(cLS_gMaestraInfo);
+                            CLS_gMaestraInfo maestraInfo = maestraSatBAL.GetEntityObjectsByUUID(dr["UUID"].ToString(), new CLS_gMaestraSATFieldNames());
+                            maestraInfo.Cancelado = true;
+                            maestraSatBAL.Save(maestraInfo);
                         }
                         else
                         {
-                            CLS_gMaestraInfo cLS_gMaestraInfo = new CLS_gMaestraInfo();
-                            cLS_gMaestraInfo.uuid = dr["UUID"].ToString();
-                            cLS_gMaestraInfo.RFCEmisor = dr["RFC Emisor"].ToString();
-                            cLS_gMaestraInfo.RFCReceptor = dr["RFC Receptor"].ToString() ;
-                            cLS_gMaestraInfo.RazonSocialEmisor = dr["Razón Social Emisor"].ToString();
-                            cLS_gMaestraInfo.RazonSocialReceptor = dr["Razón Social Receptor"].ToString();
-                            cLS_gMaestraInfo.FechaFacturacion = Convert.ToDateTime(dr["Fecha de Emisión"]);
-                            cLS_gMaestraInfo.FechaTimbrado = Convert.ToDateTime(dr["Fecha de Timbrado"]);
-                            cLS_gMaestraInfo.Total = Convert.ToDouble(dr["Total"].ToString().Replace("$", "").Replace(",", ""));
-                            cLS_gMaestraInfo.TipoComprobante = dr["Tipo Comprobante"].ToString().ToUpper(); 
-                            cLS_gMaestraInfo.Cancelado = dr["Estado"].ToString().ToUpper().Equals("CANCELADO") ? true : false;
-                            cLS_gMaestraSAT_BAL.Save(cLS_gMaestraInfo);
+                            CLS_gMaestraInfo maestraInfo = new CLS_gMaestraInfo();
+                            maestraInfo.uuid = dr["UUID"].ToString();
+                            maestraInfo.RFCEmisor = dr["RFC Emisor"].ToString();
+                            maestraInfo.RFCReceptor = dr["RFC Receptor"].ToString() ;
+                            maestraInfo.RazonSocialEmisor = dr["Razón Social Emisor"].ToString();
+                            maestraInfo.RazonSocialReceptor = dr["Razón Social Receptor"].ToString();
+                            maestraInfo.FechaFacturacion = Convert.ToDateTime(dr["Fecha de Emisión"]);
+                            maestraInfo.FechaTimbrado = Convert.ToDateTime(dr["Fecha de Timbrado"]);
+                            maestraInfo.Total = Convert.ToDouble(dr["Total"].ToString().Replace("$", "").Replace(",", ""));
+                            maestraInfo.TipoComprobante = dr["Tipo Comprobante"].ToString().ToUpper(); 
+                            maestraInfo.Cancelado = dr["Estado"].ToString().ToUpper().Equals("CANCELADO") ? true : false;
+                            maestraSatBAL.Save(maestraInfo);
                         }
                     }
                 }
@@ -1196,16 +1196,16 @@ namespace AuditaNET.Forms
                 this.splashScreenManager1.SetWaitFormCaption("Verificando Cancelados.");
                 this.splashScreenManager1.SetWaitFormDescription("");
                 DateTime valueDateTime = new DateTime();
-                CLS_gMaestraSAT_BAL cLS_gMaestraSAT_BAL = new CLS_gMaestraSAT_BAL();
+                CLS_gMaestraSAT_BAL maestraSatBAL = new CLS_gMaestraSAT_BAL();
                 
                 foreach (DataRow dr in rows)
                 {
                     var datarow = this.TablaResultados.Select(string.Format("UUID = '{0}'", dr["UUID"]), "", DataViewRowState.CurrentRows);
-                    if (cLS_gMaestraSAT_BAL.ExistComprobante(dr["UUID"].ToString()))
+                    if (maestraSatBAL.ExistComprobante(dr["UUID"].ToString()))
                     {
-                        CLS_gMaestraInfo cLS_gMaestraInfo = cLS_gMaestraSAT_BAL.GetEntityObjectsByUUID(dr["UUID"].ToString(), new CLS_gMaestraSATFieldNames());
-                        cLS_gMaestraInfo.Cancelado = true;
-                        cLS_gMaestraSAT_BAL.Save(cLS_gMaestraInfo);
+                        CLS_gMaestraInfo maestraInfo = maestraSatBAL.GetEntityObjectsByUUID(dr["UUID"].ToString(), new CLS_gMaestraSATFieldNames());
+                        maestraInfo.Cancelado = true;
+                        maestraSatBAL.Save(maestraInfo);
 
                         if (!this.TablaResultados.Columns.Contains("Importado"))
                         {
@@ -1215,31 +1215,31 @@ namespace AuditaNET.Forms
                     }
                     else
                     {
-                        CLS_AgrupacionesBAL cLS_AgrupacionesBAL = new CLS_AgrupacionesBAL();
-                        CLS_gMaestraInfo cLS_gMaestraInfo = new CLS_gMaestraInfo();
-                        cLS_gMaestraInfo.uuid = dr["UUID"].ToString();
-                        cLS_gMaestraInfo.RFCEmisor = dr["RFC Emisor"].ToString();
-                        cLS_gMaestraInfo.RFCReceptor = dr["RFC Receptor"].ToString();
-                        cLS_gMaestraInfo.RazonSocialEmisor = dr["Razón Social Emisor"].ToString();
-                        cLS_gMaestraInfo.RazonSocialReceptor = dr["Razón Social Receptor"].ToString();
-                        cLS_gMaestraInfo.FechaFacturacion = Convert.ToDateTime(dr["Fecha de Emisión"]);
-                        cLS_gMaestraInfo.FechaTimbrado = Convert.ToDateTime(dr["Fecha de Timbrado"]);
+                        CLS_AgrupacionesBAL agrupacionesBAL = new CLS_AgrupacionesBAL();
+                        CLS_gMaestraInfo maestraInfo = new CLS_gMaestraInfo();
+                        maestraInfo.uuid = dr["UUID"].ToString();
+                        maestraInfo.RFCEmisor = dr["RFC Emisor"].ToString();
+                        maestraInfo.RFCReceptor = dr["RFC Receptor"].ToString();
+                        maestraInfo.RazonSocialEmisor = dr["Razón Social Emisor"].ToString();
+                        maestraInfo.RazonSocialReceptor = dr["Razón Social Receptor"].ToString();
+                        maestraInfo.FechaFacturacion = Convert.ToDateTime(dr["Fecha de Emisión"]);
+                        maestraInfo.FechaTimbrado = Convert.ToDateTime(dr["Fecha de Timbrado"]);
                         // The month and year come from the stamping date when the configuration
                         // asks for it or is empty; otherwise they come from the emission date.
-                        valueDateTime = string.Equals(generalConfig.TipoFecha, "Fecha de Timbrado") ? Convert.ToDateTime(cLS_gMaestraInfo.FechaTimbrado) : string.IsNullOrEmpty(generalConfig.TipoFecha) ? Convert.ToDateTime(cLS_gMaestraInfo.FechaTimbrado) : cLS_gMaestraInfo.FechaFacturacion;
-                        cLS_gMaestraInfo.Total = Convert.ToDouble(dr["Total"].ToString().Replace("$", "").Replace(",", ""));
-                        cLS_gMaestraInfo.TipoComprobante = dr["Tipo Comprobante"].ToString().ToUpper();
-                        cLS_gMaestraInfo.Cancelado = dr["Estado"].ToString().ToUpper().Equals("CANCELADO") ? true : false;
+                        valueDateTime = string.Equals(generalConfig.TipoFecha, "Fecha de Timbrado") ? Convert.ToDateTime(maestraInfo.FechaTimbrado) : string.IsNullOrEmpty(generalConfig.TipoFecha) ? Convert.ToDateTime(maestraInfo.FechaTimbrado) : maestraInfo.FechaFacturacion;
+                        maestraInfo.Total = Convert.ToDouble(dr["Total"].ToString().Replace("$", "").Replace(",", ""));
+                        maestraInfo.TipoComprobante = dr["Tipo Comprobante"].ToString().ToUpper();
+                        maestraInfo.Cancelado = dr["Estado"].ToString().ToUpper().Equals("CANCELADO") ? true : false;
 
-                        cLS_gMaestraInfo.XML = " ";
-                        cLS_gMaestraInfo.Mes = getMonthName(valueDateTime.Month);
-                        cLS_gMaestraInfo.Año = valueDateTime.Year;
+                        maestraInfo.XML = " ";
+                        maestraInfo.Mes = getMonthName(valueDateTime.Month);
+                        maestraInfo.Año = valueDateTime.Year;
                         // When the issuer RFC equals the company RFC, the invoice is one the
                         // company issued and goes under "Clientes"; otherwise it goes under
                         // "Proveedores".
-                        cLS_gMaestraInfo.Origen =  string.Equals(cLS_gMaestraInfo.RFCEmisor, RFCtextEdit.EditValue.ToString().ToUpper())?"Clientes":"Proveedores";
-                        cLS_gMaestraInfo.AgrupacionId = cLS_AgrupacionesBAL.GetAgrupacionSinClasificar(cLS_gMaestraInfo.Origen, cLS_gMaestraInfo.TipoComprobante).Id;
-                        cLS_gMaestraSAT_BAL.Save(cLS_gMaestraInfo);
+                        maestraInfo.Origen =  string.Equals(maestraInfo.RFCEmisor, RFCtextEdit.EditValue.ToString().ToUpper())?"Clientes":"Proveedores";
+                        maestraInfo.AgrupacionId = agrupacionesBAL.GetAgrupacionSinClasificar(maestraInfo.Origen, maestraInfo.TipoComprobante).Id;
+                        maestraSatBAL.Save(maestraInfo);
 
                         if (!this.TablaResultados.Columns.Contains("Importado"))
                         {
@@ -1496,8 +1496,8 @@ namespace AuditaNET.Forms
                         this.SupplierProcutCheckEdit.Checked = this.generalConfig.AutoImportSupplierProduct;
                         this.WorkerProductCheckEdit.Checked = this.generalConfig.AutoImportTrabajadorProduct;
                     }
-                    CLS_CompaniaBAL cLS_CompaniaBAL = new CLS_CompaniaBAL();
-                    this.CompanyInfo = cLS_CompaniaBAL.GetCompaniaInfo();
+                    CLS_CompaniaBAL companiaBAL = new CLS_CompaniaBAL();
+                    this.CompanyInfo = companiaBAL.GetCompaniaInfo();
                     this.RFCtextEdit.Text = this.CompanyInfo.Rfc.Trim();
                     this.PasstextEdit.Focus();
                     // The navigation handlers are attached only to this instance, which is the one
