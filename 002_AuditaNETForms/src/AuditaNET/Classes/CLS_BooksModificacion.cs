@@ -45,9 +45,9 @@ namespace AuditaNET.Classes
         public void ModificaciongComprobanteSATENC()
         {
 
-            CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
-            string TableNameGComprobanteSATENC = cLS_MAESTRA.GetHeaderTableName("gComprobanteSATENC");
-            string detailTableNameGComprobanteSATENC = cLS_MAESTRA.GetDetailTableName("gComprobanteSATENC");
+            CLS_MAESTRA maestra = new CLS_MAESTRA();
+            string TableNameGComprobanteSATENC = maestra.GetHeaderTableName("gComprobanteSATENC");
+            string detailTableNameGComprobanteSATENC = maestra.GetDetailTableName("gComprobanteSATENC");
             string columnName = "NUM_DOC";
             string columnNameidDET = "idDet";
             
@@ -140,8 +140,8 @@ namespace AuditaNET.Classes
 
         public void ModificaciongComprobanteSATDET()
         {
-            CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
-            string TableNameGComprobanteSATENC = cLS_MAESTRA.GetDetailTableName("gComprobanteSATENC");
+            CLS_MAESTRA maestra = new CLS_MAESTRA();
+            string TableNameGComprobanteSATENC = maestra.GetDetailTableName("gComprobanteSATENC");
             string columnName = "NUM_DOC";
             string columnNameidDET = "idDet";
 
@@ -233,8 +233,8 @@ namespace AuditaNET.Classes
         public void ModificacionAud_ImpuestoProducto()
         {
             string columnName = "NUM_DOC";
-            CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
-            string headerTableName = cLS_MAESTRA.GetHeaderTableName("Aud_ImpuestoProducto");
+            CLS_MAESTRA maestra = new CLS_MAESTRA();
+            string headerTableName = maestra.GetHeaderTableName("Aud_ImpuestoProducto");
             if (ColumnHasCorrectProperties(headerTableName, columnName))
             {
                 Console.WriteLine("La columna " + columnName + " es de tipo numeric(11,0).");
@@ -283,7 +283,7 @@ namespace AuditaNET.Classes
             // The connection is read from CONFIG here, while the helpers below read
             // CONFIG.SystemConnectionString themselves.
             string conn = CONFIG.SystemConnectionString;
-            CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
+            CLS_MAESTRA maestra = new CLS_MAESTRA();
             string htableName = "dbCONF_BLOQ";
             string columnName = "FOL_ACT";
             // FOL_ACT counts as correct as soon as it is bigint. Its index handling follows the
@@ -335,8 +335,8 @@ namespace AuditaNET.Classes
         {
 
             string columnName = "NUM_DOC";
-            CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
-            string tableName = cLS_MAESTRA.GetHeaderTableName("gmaestraSAT");
+            CLS_MAESTRA maestra = new CLS_MAESTRA();
+            string tableName = maestra.GetHeaderTableName("gmaestraSAT");
             if (ColumnHasCorrectProperties(tableName, columnName))
             {
                 Console.WriteLine("La columna " + columnName + " es de tipo numeric(11,0).");
@@ -384,8 +384,8 @@ namespace AuditaNET.Classes
         public void ModificacionImpuestosRetencionesLocales()
         {
             string columnName = "TextAlias";
-            CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
-            string tableName = cLS_MAESTRA.GetHeaderTableName("ImpuestosRetencionesLocalesSAT");
+            CLS_MAESTRA maestra = new CLS_MAESTRA();
+            string tableName = maestra.GetHeaderTableName("ImpuestosRetencionesLocalesSAT");
 
             // GetHeaderTableName yields an empty or blank name when the table is not found. In
             // that case nothing is altered, and the user gets a message instead of an exception.
@@ -449,8 +449,8 @@ namespace AuditaNET.Classes
         {
             string columnName = "NUM_DOC";
             string columnName2 = "CVE_ENC";
-            CLS_MAESTRA cLS_MAESTRA = new CLS_MAESTRA();
-            string tableName = cLS_MAESTRA.GetHeaderTableName("Aud_ImpuestoProducto");
+            CLS_MAESTRA maestra = new CLS_MAESTRA();
+            string tableName = maestra.GetHeaderTableName("Aud_ImpuestoProducto");
 
             if (!string.IsNullOrWhiteSpace(tableName))
             {
