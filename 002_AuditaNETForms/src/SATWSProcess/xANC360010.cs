@@ -373,39 +373,39 @@ namespace AuditaNET.Forms.SATWSProcess
 				ChangeStatusProgress(rowHandle, 0, "En Proceso", "Descargando...");
 				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Descargando);
 				List<CLS_DescargaInfo> descargas = new List<CLS_DescargaInfo>();
-				CLS_VerificacionInfo cLS_VerificacionInfo = new CLS_Verificacion_BAL().GetEntityObjectByFilter(string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''")));
-				if (cLS_VerificacionInfo == null)
+				CLS_VerificacionInfo verificacion = new CLS_Verificacion_BAL().GetEntityObjectByFilter(string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''")));
+				if (verificacion == null)
 				{
 					throw new Exception("No se encontró la información de la verificación de la solicitud");
 				}
-				if (cLS_VerificacionInfo.Paquetes == null)
+				if (verificacion.Paquetes == null)
 				{
 					throw new Exception("No se encontraron los paquetes de la solicitud");
 				}
-				if (cLS_VerificacionInfo.Paquetes.Count == 0)
+				if (verificacion.Paquetes.Count == 0)
 				{
 					throw new Exception("No se encontraron los paquetes de la solicitud");
 				}
-				CLS_Descarga_BAL cLS_Descarga_BAL = new CLS_Descarga_BAL();
+				CLS_Descarga_BAL descargaBAL = new CLS_Descarga_BAL();
 				int paquetesDescargados = 0;
-				foreach (CLS_PaqueteInfo paquete in cLS_VerificacionInfo.Paquetes)
+				foreach (CLS_PaqueteInfo paquete in verificacion.Paquetes)
 				{
-					CLS_DescargaInfo cLS_DescargaInfo = Classes.CLS_SATWSProcess.DownloadFromSWSATOneByOne(ref _SolicitudInfo, carpetaDescargas, ref msg, paquete);
+					CLS_DescargaInfo descarga = Classes.CLS_SATWSProcess.DownloadFromSWSATOneByOne(ref _SolicitudInfo, carpetaDescargas, ref msg, paquete);
 					if (!string.IsNullOrEmpty(msg))
 					{
 						throw new Exception(msg);
 					}
-					descargas.Add(cLS_DescargaInfo);
-					rutasZip.Add(cLS_DescargaInfo.RutaZip);
-					cLS_Descarga_BAL.Save(cLS_DescargaInfo);
-					SaveDownloadOnServer(cLS_DescargaInfo, _SolicitudInfo);
+					descargas.Add(descarga);
+					rutasZip.Add(descarga.RutaZip);
+					descargaBAL.Save(descarga);
+					SaveDownloadOnServer(descarga, _SolicitudInfo);
 					paquetesDescargados++;
-					ChangeStatusProgress(rowHandle, paquetesDescargados * 100 / cLS_VerificacionInfo.Paquetes.Count, "En Proceso", "Descargando...");
+					ChangeStatusProgress(rowHandle, paquetesDescargados * 100 / verificacion.Paquetes.Count, "En Proceso", "Descargando...");
 				}
 				foreach (CLS_DescargaInfo item in descargas)
 				{
 					rutasZip.Add(item.RutaZip);
-					cLS_Descarga_BAL.Save(item);
+					descargaBAL.Save(item);
 					SaveDownloadOnServer(item, _SolicitudInfo);
 				}
 				ChangeStatusProgress(rowHandle, 100, "Completo", carpetaSolicitud);
@@ -463,9 +463,9 @@ namespace AuditaNET.Forms.SATWSProcess
 				ChangeStatusProgress(rowHandle, 0, "En Proceso", "Recuperando...");
 				MessageToSplash("Recuperando paquetes", "Espere... esto puede tardar varios minutos...");
 				ChangeEstatus(ref _SolicitudInfo, SolicitudSAT.Status.Recuperando);
-				CLS_Descarga_BAL cLS_Descarga_BAL = new CLS_Descarga_BAL();
+				CLS_Descarga_BAL descargaBAL = new CLS_Descarga_BAL();
 				string filtro = string.Format("{0}='{1}'", "IdSolicitud", _SolicitudInfo.IdSolicitud?.Replace("'", "''"));
-				List<CLS_DescargaInfo> descargas = cLS_Descarga_BAL.GetEntityObjectByFilter(filtro);
+				List<CLS_DescargaInfo> descargas = descargaBAL.GetEntityObjectByFilter(filtro);
 				foreach (CLS_DescargaInfo iDescargaServer in GetDownloadsFromServer(_SolicitudInfo))
 				{
 					if (!descargas.Exists((CLS_DescargaInfo x) => x.IdPaquete == iDescargaServer.IdPaquete))
@@ -515,7 +515,7 @@ namespace AuditaNET.Forms.SATWSProcess
 						LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(rutaZipLocal, bytes);
 						rutasZip.Add(rutaZipLocal);
 						item.RutaZip = rutaZipLocal;
-						cLS_Descarga_BAL.Save(item);
+						descargaBAL.Save(item);
 						resultado += string.Format("Paquete {1} recuperado de la base de datos local [{2}].{0}", Environment.NewLine, item.IdPaquete, rutaZipLocal);
 						recuperadoLocal = true;
 					}
@@ -538,7 +538,7 @@ namespace AuditaNET.Forms.SATWSProcess
 						LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(rutaZipCentral, fileAsByteArray);
 						rutasZip.Add(rutaZipCentral);
 						item.RutaZip = rutaZipCentral;
-						cLS_Descarga_BAL.Save(item);
+						descargaBAL.Save(item);
 						resultado += string.Format("Paquete {1} recuperado de la base de datos central [{2}].{0}", Environment.NewLine, item.IdPaquete, rutaZipCentral);
 						try
 						{
@@ -751,10 +751,10 @@ namespace AuditaNET.Forms.SATWSProcess
 
 		private bool CanExecuteDownload(ref CLS_SolicitudInfo _WSSolicitud)
 		{
-			CLS_SolicitudInfo cLS_SolicitudInfo = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>).Find((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Descargando || x.EstatusAuditaNET == SolicitudSAT.Status.Importando || x.EstatusAuditaNET == SolicitudSAT.Status.Extrayendo || x.EstatusAuditaNET == SolicitudSAT.Status.Recuperando);
-			if (cLS_SolicitudInfo != null)
+			CLS_SolicitudInfo solicitudEnProceso = (SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>).Find((CLS_SolicitudInfo x) => x.EstatusAuditaNET == SolicitudSAT.Status.Descargando || x.EstatusAuditaNET == SolicitudSAT.Status.Importando || x.EstatusAuditaNET == SolicitudSAT.Status.Extrayendo || x.EstatusAuditaNET == SolicitudSAT.Status.Recuperando);
+			if (solicitudEnProceso != null)
 			{
-				if (cLS_SolicitudInfo.Id == _WSSolicitud.Id)
+				if (solicitudEnProceso.Id == _WSSolicitud.Id)
 				{
 					MessageBox.Show("Ya se está ejecutando el proceso de esta solicitud.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					return false;
@@ -824,10 +824,10 @@ namespace AuditaNET.Forms.SATWSProcess
 				if (File.Exists(FileZipURL))
 				{
 					FileInfo fileInfo = new FileInfo(FileZipURL);
-					LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book cLS_Book = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
+					LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book book = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book();
 					NorlaTix.Entities.Document document = new NorlaTix.Entities.Document
 					{
-						BookId = cLS_Book.GetBookId(_maestra.GetHeaderTableName("SATWSDescarga")),
+						BookId = book.GetBookId(_maestra.GetHeaderTableName("SATWSDescarga")),
 						BookSection = "E",
 						FieldName = "NombreZip",
 						DocumentId = Id,
@@ -849,15 +849,15 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			try
 			{
-				Classes.CLS_RequestService cLS_RequestService = new Classes.CLS_RequestService();
+				Classes.CLS_RequestService requestService = new Classes.CLS_RequestService();
 				Dictionary<string, string> dictionary = new Dictionary<string, string>();
 				dictionary.Add("IdPackageSAT", DescargaInfo.IdPaquete);
 				byte[] fileAsByteArray = LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.GetFileAsByteArray(DescargaInfo.RutaZip);
-				XDocument xml_request = cLS_RequestService.CreateXML_Call("RespaldoPaquete", dictionary);
-				XDocument answer = cLS_RequestService.SavePackageBackSAT(xml_request, fileAsByteArray);
-				string valueAttrib = cLS_RequestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Value");
-				string valueAttrib2 = cLS_RequestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Message");
-				string valueAttrib3 = cLS_RequestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Comments");
+				XDocument xml_request = requestService.CreateXML_Call("RespaldoPaquete", dictionary);
+				XDocument answer = requestService.SavePackageBackSAT(xml_request, fileAsByteArray);
+				string valueAttrib = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Value");
+				string valueAttrib2 = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Message");
+				string valueAttrib3 = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Comments");
 				if (!string.IsNullOrEmpty(valueAttrib3))
 				{
 					throw new Exception(valueAttrib3);
@@ -878,17 +878,17 @@ namespace AuditaNET.Forms.SATWSProcess
 		{
 			try
 			{
-				Classes.CLS_RequestService cLS_RequestService = new Classes.CLS_RequestService();
+				Classes.CLS_RequestService requestService = new Classes.CLS_RequestService();
 				Dictionary<string, string> dictionary = new Dictionary<string, string>();
-				dictionary.Add("RequestId", cLS_RequestService.GetRequestIdOnServer(SATWSSolicitudInfo).ToString());
+				dictionary.Add("RequestId", requestService.GetRequestIdOnServer(SATWSSolicitudInfo).ToString());
 				dictionary.Add("IdPackageSAT", SATWSDescargaInfo.IdPaquete);
 				dictionary.Add("NameZip", SATWSDescargaInfo.NombreZip);
 				dictionary.Add("PathZip", SATWSDescargaInfo.RutaZip);
-				XDocument xml_request = cLS_RequestService.CreateXML_Call("Descarga", dictionary);
-				XDocument xDocument = cLS_RequestService.SaveDownloadSAT(xml_request);
-				string valueAttrib = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Value");
-				_ = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Message");
-				string valueAttrib2 = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Comments");
+				XDocument xml_request = requestService.CreateXML_Call("Descarga", dictionary);
+				XDocument answer = requestService.SaveDownloadSAT(xml_request);
+				string valueAttrib = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Value");
+				_ = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Message");
+				string valueAttrib2 = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Comments");
 				if (!string.IsNullOrEmpty(valueAttrib2))
 				{
 					throw new Exception(valueAttrib2);
@@ -908,9 +908,9 @@ namespace AuditaNET.Forms.SATWSProcess
 				Dictionary<string, string> dictionary = new Dictionary<string, string>();
 				dictionary.Add("IdPackageSAT", SATWSDescargaInfo.IdPaquete);
 				string msg = string.Empty;
-				Classes.CLS_RequestService cLS_RequestService = new Classes.CLS_RequestService();
-				XDocument xml_request = cLS_RequestService.CreateXML_Call("RespaldoPaquete", dictionary);
-				byte[] filePackageBackSAT = cLS_RequestService.GetFilePackageBackSAT(xml_request, ref msg);
+				Classes.CLS_RequestService requestService = new Classes.CLS_RequestService();
+				XDocument xml_request = requestService.CreateXML_Call("RespaldoPaquete", dictionary);
+				byte[] filePackageBackSAT = requestService.GetFilePackageBackSAT(xml_request, ref msg);
 				if (!string.IsNullOrEmpty(msg))
 				{
 					throw new Exception(msg);
@@ -929,11 +929,11 @@ namespace AuditaNET.Forms.SATWSProcess
 			{
 				Dictionary<string, string> dictionary = new Dictionary<string, string>();
 				dictionary.Add("IdPackageSAT", SATWSDescargaInfo.IdPaquete);
-				Classes.CLS_RequestService cLS_RequestService = new Classes.CLS_RequestService();
-				XDocument xml_request = cLS_RequestService.CreateXML_Call("RespaldoPaquete", dictionary);
-				XDocument xDocument = cLS_RequestService.GetPackageBackSAT(xml_request);
-				string valueAttrib = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Value");
-				string valueAttrib2 = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Comments");
+				Classes.CLS_RequestService requestService = new Classes.CLS_RequestService();
+				XDocument xml_request = requestService.CreateXML_Call("RespaldoPaquete", dictionary);
+				XDocument answer = requestService.GetPackageBackSAT(xml_request);
+				string valueAttrib = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Value");
+				string valueAttrib2 = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Comments");
 				if (!string.IsNullOrEmpty(valueAttrib2))
 				{
 					throw new Exception(valueAttrib2);
@@ -952,11 +952,11 @@ namespace AuditaNET.Forms.SATWSProcess
 			{
 				Dictionary<string, string> dictionary = new Dictionary<string, string>();
 				dictionary.Add("IdPackageSAT", SATWSDescargaInfo.IdPaquete);
-				Classes.CLS_RequestService cLS_RequestService = new Classes.CLS_RequestService();
-				XDocument xml_request = cLS_RequestService.CreateXML_Call("HistorialRespaldo", dictionary);
-				XDocument xDocument = cLS_RequestService.SaveRecordPackageSAT(xml_request);
-				string valueAttrib = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Value");
-				string valueAttrib2 = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Comments");
+				Classes.CLS_RequestService requestService = new Classes.CLS_RequestService();
+				XDocument xml_request = requestService.CreateXML_Call("HistorialRespaldo", dictionary);
+				XDocument answer = requestService.SaveRecordPackageSAT(xml_request);
+				string valueAttrib = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Value");
+				string valueAttrib2 = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Comments");
 				if (!string.IsNullOrEmpty(valueAttrib2))
 				{
 					throw new Exception(valueAttrib2);
@@ -974,18 +974,18 @@ namespace AuditaNET.Forms.SATWSProcess
 			try
 			{
 				List<CLS_DescargaInfo> descargas = new List<CLS_DescargaInfo>();
-				Classes.CLS_RequestService cLS_RequestService = new Classes.CLS_RequestService();
+				Classes.CLS_RequestService requestService = new Classes.CLS_RequestService();
 				Dictionary<string, string> dictionary = new Dictionary<string, string>();
-				dictionary.Add("RequestId", cLS_RequestService.GetRequestIdOnServer(SATWSSolicitudInfo).ToString());
-				XDocument xml_request = cLS_RequestService.CreateXML_Call("Descarga", dictionary);
-				XDocument xDocument = cLS_RequestService.FindDownloadsSAT(xml_request);
-				_ = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Value");
-				string valueAttrib = cLS_RequestService.GetValueAttrib(xDocument, "Response", "Answer", "Result", "Comments");
+				dictionary.Add("RequestId", requestService.GetRequestIdOnServer(SATWSSolicitudInfo).ToString());
+				XDocument xml_request = requestService.CreateXML_Call("Descarga", dictionary);
+				XDocument answer = requestService.FindDownloadsSAT(xml_request);
+				_ = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Value");
+				string valueAttrib = requestService.GetValueAttrib(answer, "Response", "Answer", "Result", "Comments");
 				if (!string.IsNullOrEmpty(valueAttrib))
 				{
 					throw new Exception(valueAttrib);
 				}
-				using (IEnumerator<XElement> enumerator = xDocument.Element("Response").Element("Entities").Elements("Entity")
+				using (IEnumerator<XElement> enumerator = answer.Element("Response").Element("Entities").Elements("Entity")
 					.GetEnumerator())
 				{
 					while (enumerator.MoveNext())
@@ -1019,8 +1019,8 @@ namespace AuditaNET.Forms.SATWSProcess
 				{
 					ConnectionString = systemConnectionString
 				};
-				LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL cLS_CompaniaBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL();
-				CompanyInfo = cLS_CompaniaBAL.GetCompaniaInfo();
+				LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL companiaBAL = new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL();
+				CompanyInfo = companiaBAL.GetCompaniaInfo();
 				if (CompanyInfo == null)
 				{
 					throw new Exception("Debe configurar los datos de la empresa.");
@@ -1228,28 +1228,28 @@ namespace AuditaNET.Forms.SATWSProcess
 			Application.DoEvents();
 			SetProgramMessage(string.Empty);
 			ImportTimer.Stop();
-			CLS_SolicitudInfo cLS_SolicitudInfo = SolicitudesGridView.GetRow(LastHndSolicitud) as CLS_SolicitudInfo;
-			new Classes.CLS_RequestService().UpdateStatusRequestOnServer(cLS_SolicitudInfo, "Importada");
-			ChangeEstatus(ref cLS_SolicitudInfo, isRecovering ? SolicitudSAT.Status.Recuperada : SolicitudSAT.Status.Importada);
+			CLS_SolicitudInfo solicitud = SolicitudesGridView.GetRow(LastHndSolicitud) as CLS_SolicitudInfo;
+			new Classes.CLS_RequestService().UpdateStatusRequestOnServer(solicitud, "Importada");
+			ChangeEstatus(ref solicitud, isRecovering ? SolicitudSAT.Status.Recuperada : SolicitudSAT.Status.Importada);
 			LastNumDocSolicitud = 0;
 			LastHndSolicitud = -1;
 			LoadData();
-			CLS_ResultSATProcess_BAL.sendEmail("", cLS_SolicitudInfo, ImportBAL.dtImported, bPrivateMail: false);
+			CLS_ResultSATProcess_BAL.sendEmail("", solicitud, ImportBAL.dtImported, bPrivateMail: false);
 			string pregunta = "¿Desea verificar la existencia de comprobantes cancelados?";
 			if (!AutoStart)
 			{
 				if (MessageBox.Show(pregunta, "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
 				{
-					VerificarCancelados(cLS_SolicitudInfo);
+					VerificarCancelados(solicitud);
 				}
-				else if (cLS_SolicitudInfo.VerReporte)
+				else if (solicitud.VerReporte)
 				{
-					ShowResults(cLS_SolicitudInfo.Id);
+					ShowResults(solicitud.Id);
 				}
 			}
 			else if (AutoStart && BusquedaCancelado)
 			{
-				VerificarCancelados(cLS_SolicitudInfo);
+				VerificarCancelados(solicitud);
 			}
 			Execute_EsperaDescarga();
 		}
