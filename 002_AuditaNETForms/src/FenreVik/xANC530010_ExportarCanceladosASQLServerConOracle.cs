@@ -72,12 +72,12 @@ namespace AuditaNET.Forms.FenreVik
                 return;
             }
             else {
-                CLS_gMaestraSAT_BAL cLS_GMaestraSATObj = new CLS_gMaestraSAT_BAL();
-                Dt_Facturas_TMP = cLS_GMaestraSATObj.GetStructureFenreVik();//datatable final
-                Dt_Facturas = cLS_GMaestraSATObj.GetStructureFenreVik();//datatable final
-                dt_oracle = cLS_GMaestraSATObj.GetStructureFenreVik();
-                dt_oracle_Concentrado = cLS_GMaestraSATObj.GetStructureFenreVik();
-                dt_oracle_Aux = cLS_GMaestraSATObj.GetStructureFenreVik();
+                CLS_gMaestraSAT_BAL maestraSATBAL = new CLS_gMaestraSAT_BAL();
+                Dt_Facturas_TMP = maestraSATBAL.GetStructureFenreVik();//datatable final
+                Dt_Facturas = maestraSATBAL.GetStructureFenreVik();//datatable final
+                dt_oracle = maestraSATBAL.GetStructureFenreVik();
+                dt_oracle_Concentrado = maestraSATBAL.GetStructureFenreVik();
+                dt_oracle_Aux = maestraSATBAL.GetStructureFenreVik();
                 string origen = string.Empty; 
                 string eBookConnstring = string.Empty;              
                 foreach (CLS_Conf_Import_SPInfo configInfo in List_dbConf)
@@ -103,13 +103,13 @@ namespace AuditaNET.Forms.FenreVik
                     else{
                         eBookConnstring = CONFIG.CONN_STRING_BOOK;
                     }
-                    CLS_CompaniaBAL cLS_CompaniaBAL = new CLS_CompaniaBAL
+                    CLS_CompaniaBAL companiaBAL = new CLS_CompaniaBAL
                     {
                         ConnectionString = eBookConnstring
                     };
                     CLS_CompaniaInfo RFCEmpresa = new CLS_CompaniaInfo();
 
-                    RFCEmpresa = cLS_CompaniaBAL.GetCompaniaInfo();
+                    RFCEmpresa = companiaBAL.GetCompaniaInfo();
 
                     // A configuration whose company record comes back null contributes no
                     // invoices.
@@ -126,7 +126,7 @@ namespace AuditaNET.Forms.FenreVik
                         {
                             origen = "Clientes";
                         }
-                        Dt_Facturas_TMP = cLS_GMaestraSATObj.GetFacturasCanceladasFenreVik(FHAINIdateEdit.Text, FHAFINdateEdit.Text, VerificarcheckEdit.Checked, 
+                        Dt_Facturas_TMP = maestraSATBAL.GetFacturasCanceladasFenreVik(FHAINIdateEdit.Text, FHAFINdateEdit.Text, VerificarcheckEdit.Checked, 
                                             origen, RFCEmpresa.Rfc, eBookConnstring, configInfo.Id);
                         // Merge adds every configuration's rows into one table, and each row keeps
                         // its IdConf so it can be split again for the Oracle pass.
@@ -165,7 +165,7 @@ namespace AuditaNET.Forms.FenreVik
                                 // configuration, so one company's rows and IDs never go to another
                                 // company's table.
                                 dt_oracle_Aux = new DataTable();
-                                dt_oracle_Aux = cLS_GMaestraSATObj.GetStructureFenreVik();
+                                dt_oracle_Aux = maestraSATBAL.GetStructureFenreVik();
                                 // Only the rows gathered for this configuration, tagged by IdConf,
                                 // are looked up in its cancellation table. A configuration with no
                                 // rows is skipped and sends no query.
@@ -229,7 +229,7 @@ namespace AuditaNET.Forms.FenreVik
                                                         configInfo.TablaCancelaciones, ordenesCadena, System.Environment.NewLine);
                                         }
                                     }
-                                    dt_oracle = cLS_GMaestraSATObj.GetCanceladosOracle(configInfo.Servidor, configInfo.Protocolo, configInfo.Puerto, configInfo.Service_Name,
+                                    dt_oracle = maestraSATBAL.GetCanceladosOracle(configInfo.Servidor, configInfo.Protocolo, configInfo.Puerto, configInfo.Service_Name,
                                                                             configInfo.DataBase, configInfo.USR, configInfo.Password, consulta, dt_oracle_Aux,
                                                                             splashScreenManager1,configInfo.TablaCancelaciones);
                                     dt_oracle_Concentrado.Merge(dt_oracle);
