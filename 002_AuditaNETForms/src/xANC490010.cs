@@ -122,10 +122,10 @@ namespace AuditaNET.Forms
                         DataRow[] ArchivoDescargables = dt.Select("XML is not null and XML <> ''", "", DataViewRowState.CurrentRows);
                         if (ArchivoDescargables != null)
                             this.ArchivosDescargables = ArchivoDescargables.Length;
-                        XMLSATHandler sATHandler = new XMLSATHandler();
+                        XMLSATHandler xmlHandler = new XMLSATHandler();
                         try
                         {
-                            sATHandler.ParallelDownload(dt, folder, cookie);
+                            xmlHandler.ParallelDownload(dt, folder, cookie);
                         }
                         finally
                         {
@@ -165,8 +165,8 @@ namespace AuditaNET.Forms
                 this.SetProgramMessage("Procesando");
                 SplashScreenManager2.SetWaitFormCaption("Procesando.");
 
-                CLS_SATBot sATBot = new CLS_SATBot();
-                XMLSATHandler xMLSATHandler = new XMLSATHandler();
+                CLS_SATBot satBot = new CLS_SATBot();
+                XMLSATHandler xmlHandler = new XMLSATHandler();
                 CLS_GeneralConfig_BAL configuRFC = new CLS_GeneralConfig_BAL();
                 // The configuration is re-read on every run. Folder paths changed since the form
                 // opened are therefore picked up.
@@ -182,7 +182,7 @@ namespace AuditaNET.Forms
                 ComprobantesSAT = CLS_SATBot.FormatTable();
                 FaltantesSAT = CLS_SATBot.FormatTable();
                 ErroresSAT = CLS_SATBot.FormatTable();
-                sATBot.getResultsDataTable(SATwebBrowser, ComprobantesSAT);
+                satBot.getResultsDataTable(SATwebBrowser, ComprobantesSAT);
 
                 if (ComprobantesSAT.Rows.Count > 0)
                 {
@@ -190,7 +190,7 @@ namespace AuditaNET.Forms
                     // The cookie is read for the current portal page so the downloads reuse the
                     // browser's logged-in session.
                     string cookie = XMLSATHandler.getCookie(SATwebBrowser.Document.Url.ToString());
-                    folder = sATBot.getFolder(SATwebBrowser);
+                    folder = satBot.getFolder(SATwebBrowser);
                     downloadParallel(folder, cookie, ComprobantesSAT);
 
                     // Rows with no download reference have no file to import.
@@ -762,26 +762,26 @@ namespace AuditaNET.Forms
                 SplashScreenManager2.ShowWaitForm();
                 SplashScreenManager2.SetWaitFormCaption("Procesando.");
 
-                CLS_SATBot sATBot = new CLS_SATBot();
-                XMLSATHandler xMLSATHandler = new XMLSATHandler();
+                CLS_SATBot satBot = new CLS_SATBot();
+                XMLSATHandler xmlHandler = new XMLSATHandler();
                 CLS_GeneralConfig_BAL configuRFC = new CLS_GeneralConfig_BAL();
                 DataTable dt1 = CLS_SATBot.FormatTable();
                 ErroresSAT = CLS_SATBot.FormatTable();
-                sATBot.getResultsDataTable(SATwebBrowser, dt1);
+                satBot.getResultsDataTable(SATwebBrowser, dt1);
 
                 if (dt1.Rows.Count > 0)
                 {
                     SplashScreenManager2.SetWaitFormCaption("Descargando...");
                     string cookie = XMLSATHandler.getCookie(SATwebBrowser.Document.Url.ToString());
                     List<int> errorsList = new List<int>();
-                    string ProcessedFolder = sATBot.getFolder(SATwebBrowser);
+                    string ProcessedFolder = satBot.getFolder(SATwebBrowser);
                     for (int i = 0; i < dt1.Rows.Count; i++)
                     {
                         if (!string.IsNullOrEmpty(dt1.Rows[i]["XML"].ToString()))
                         {
                             try
                             {
-                                xMLSATHandler.downloadXML(dt1.Rows[i]["UUID"].ToString(), ProcessedFolder, dt1.Rows[i]["XML"].ToString(), cookie);
+                                xmlHandler.downloadXML(dt1.Rows[i]["UUID"].ToString(), ProcessedFolder, dt1.Rows[i]["XML"].ToString(), cookie);
                             }
                             catch (System.TimeoutException)
                             {
