@@ -263,7 +263,7 @@ namespace AuditaNET.Forms.Utilerias
 
                 CLS_ClientConfiguration objConfig = new CLS_ClientConfiguration();
                 LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo info = objConfig.GetConfig();
-                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo cLS_EstuderConfigurationInfo = info;
+                LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo correoConfig = info;
                 CLS_CompaniaBAL objComp = new CLS_CompaniaBAL();
                 CLS_CompaniaInfo CompanyInfo;
                 List<String> Adjuntos = new List<string>();
@@ -315,11 +315,11 @@ namespace AuditaNET.Forms.Utilerias
                 #endregion
                 
                 LORVAVEX.EVRERA.BusinessLayer.CLS_Email.SendEmailMessage(
-                cLS_EstuderConfigurationInfo.SmtpServer,
-                cLS_EstuderConfigurationInfo.SmtpPort,
-                cLS_EstuderConfigurationInfo.SmtpLogin,
-                cLS_EstuderConfigurationInfo.SmtpPass,
-                cLS_EstuderConfigurationInfo.SmtpLogin,
+                correoConfig.SmtpServer,
+                correoConfig.SmtpPort,
+                correoConfig.SmtpLogin,
+                correoConfig.SmtpPass,
+                correoConfig.SmtpLogin,
                 "Verificación de Bitacora",
                 Destinatarios,
                 Titulo,
@@ -327,7 +327,7 @@ namespace AuditaNET.Forms.Utilerias
                 false,
                 true,
                 Adjuntos,
-                cLS_EstuderConfigurationInfo.SmtpSSL);
+                correoConfig.SmtpSSL);
             }
             catch (Exception)
             {
