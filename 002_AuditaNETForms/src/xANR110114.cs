@@ -396,7 +396,7 @@ namespace AuditaNET.Forms
                         values.Add(idgMaestra);
 
 
-                        CLS_QRCodeBAL qRCodeBAL = new CLS_QRCodeBAL();
+                        CLS_QRCodeBAL qrCodeBAL = new CLS_QRCodeBAL();
                         CLS_gComprobanteInfo gComprobante = new CLS_gComprobanteInfo();
                         gComprobante = (new CLS_gComproanteSAT_BAL()).GetEntityObject(gMaestraInfo.ID);
 
@@ -404,7 +404,7 @@ namespace AuditaNET.Forms
                         // It is removed again after PerformReport returns. It is stored under the SAT
                         // book's key (99), as the other SAT master windows store it.
                         if (gComprobante != null)
-                            qRCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobante.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
+                            qrCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, gMaestraInfo.Total, gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, gComprobante.SelloCFD, gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
 
                             CLS_Report cReport = new CLS_Report()
                         {
@@ -412,7 +412,7 @@ namespace AuditaNET.Forms
                         };
                         cReport.PerformReport(reportInfo.Id, values, 0);
 
-                        qRCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
+                        qrCodeBAL.DeleteQRCode(99, gMaestraInfo.ID);
                         
                     }
                 }
@@ -453,13 +453,13 @@ namespace AuditaNET.Forms
                         {
                             if (!string.IsNullOrEmpty(row["EstatusSAT"].ToString()))
                             {
-                                CLS_gMaestraSAT_BAL sATBAL = new CLS_gMaestraSAT_BAL();
-                                oInfo = sATBAL.GetEntityObjects(Convert.ToInt32(row["IdgMaestra"]));
+                                CLS_gMaestraSAT_BAL gMaestraSATBAL = new CLS_gMaestraSAT_BAL();
+                                oInfo = gMaestraSATBAL.GetEntityObjects(Convert.ToInt32(row["IdgMaestra"]));
                                 // The XML is fetched by uuid only when the stored uuid is longer
                                 // than 36 characters. Otherwise the XML already in the entity is
                                 // used.
                                 if (oInfo != null && oInfo.uuid.Length > 36)
-                                    oInfo.XML = sATBAL.GetGenericXML(oInfo.uuid);
+                                    oInfo.XML = gMaestraSATBAL.GetGenericXML(oInfo.uuid);
                             }
                             else
                             {
@@ -551,10 +551,10 @@ namespace AuditaNET.Forms
                                       
                                 if (!string.IsNullOrEmpty(row["EstatusSAT"].ToString()))
                                 {
-                                    CLS_gMaestraSAT_BAL sATBAL = new CLS_gMaestraSAT_BAL();
-                                    oInfo = sATBAL.GetEntityObjects(Convert.ToInt32(row["IdgMaestra"]));
+                                    CLS_gMaestraSAT_BAL gMaestraSATBAL = new CLS_gMaestraSAT_BAL();
+                                    oInfo = gMaestraSATBAL.GetEntityObjects(Convert.ToInt32(row["IdgMaestra"]));
                                     if (oInfo != null && oInfo.uuid.Length > 36)
-                                        oInfo.XML = sATBAL.GetGenericXML(oInfo.uuid);
+                                        oInfo.XML = gMaestraSATBAL.GetGenericXML(oInfo.uuid);
                                 }
                                 else
                                 {
