@@ -629,7 +629,7 @@ namespace AuditaNET.Forms
                     // per receipt, with its XML and, when available, its PDF.
                     for (int i = 0; i < indexRow.Length; i++)
                     {
-                        CLS_ReportBAL cLS_ReportBAL = new CLS_ReportBAL();   
+                        CLS_ReportBAL reportBAL = new CLS_ReportBAL();   
                         // The value is read by row handle from the grid on the UI thread. Rows
                         // without a UUID are skipped silently.
                         int rowHandle = indexRow[i];
@@ -668,15 +668,15 @@ namespace AuditaNET.Forms
 
                                     // Any failure in building the PDF is swallowed. The mail then
                                     // goes with the XML only, because the PDF file will not exist.
-                                    CLS_ReportInfo cLS_ReportInfo = (CLS_ReportInfo)cLS_ReportBAL.GetReport("GetComprobantesSAT");
+                                    CLS_ReportInfo reportInfo = (CLS_ReportInfo)reportBAL.GetReport("GetComprobantesSAT");
 
-                                    if (cLS_ReportInfo == null)
+                                    if (reportInfo == null)
                                     {
                                         throw new Exception("No se ha encontrado el reporte.");
                                     }
 
                                     PDFpath = Path.Combine(dir, string.Format("{0}.PDF", UUID));
-                                    string ReportPath = cLS_ReportBAL.GetRPTFilePath(Path.Combine(Environment.CurrentDirectory, "RPT"), cLS_ReportInfo.Id);
+                                    string ReportPath = reportBAL.GetRPTFilePath(Path.Combine(Environment.CurrentDirectory, "RPT"), reportInfo.Id);
 
                                     // The report takes the record ID, not the UUID, as its only
                                     // parameter.
