@@ -500,10 +500,10 @@ namespace AuditaNET.Forms
                 }
                 if (CurrentSettings.SatelliteName.ToString() == "GUARDATA")
                 {
-                    LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL cLS_GeneralConfigBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL();
-                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo cLS_GeneralConfigInfo = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo();
-                    cLS_GeneralConfigInfo = cLS_GeneralConfigBAL.GetGeneralConfig();
-                    if (cLS_GeneralConfigInfo.TipoFecha == "Fecha de Facturación")
+                    LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL generalConfigBAL = new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_GeneralConfigBAL();
+                    LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo generalConfig = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo();
+                    generalConfig = generalConfigBAL.GetGeneralConfig();
+                    if (generalConfig.TipoFecha == "Fecha de Facturación")
                     {
                         FieldDate = CurrentSettings.FieldsMaestra.FechaFacturacion;
                     }
