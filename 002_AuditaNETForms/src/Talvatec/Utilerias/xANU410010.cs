@@ -268,8 +268,8 @@ namespace AuditaNET.Forms.Talvatec.Utilerias
             try
             {
                 DataTable dt = new DataTable();
-                CLS_Proyectos cLS_Proyectos = new CLS_Proyectos();
-                dt = cLS_Proyectos.GetProjects();
+                CLS_Proyectos proyectos = new CLS_Proyectos();
+                dt = proyectos.GetProjects();
                 // When there are no projects, the lookup is left without a data source, so IsValid
                 // rejects the save for lack of a project.
                 if (dt != null && dt.Rows.Count > 0)
