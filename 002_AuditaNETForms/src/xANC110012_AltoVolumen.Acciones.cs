@@ -50,7 +50,7 @@ namespace AuditaNET.Forms
                 if (TempGridCheckMarkSelection.SelectedCount == 0)
                     throw new Exception("No se ha seleccionado ningún comprobante para validar.");
 
-                var cLS_ComprobanteBAL = new CLS_ComprobanteBAL();
+                var comprobanteBAL = new CLS_ComprobanteBAL();
                 for (var i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                 {
                     if (!splashScreenManager1.IsSplashFormVisible) splashScreenManager1.ShowWaitForm();
@@ -118,7 +118,7 @@ namespace AuditaNET.Forms
                                 ? Regex.Replace(CLS_gMaestraInfo.uuid, "-[0-9]{1,5}$", "")
                                 : CLS_gMaestraInfo.uuid;
 
-                            var estatusTemp = cLS_ComprobanteBAL.EstatusAnteSAT(
+                            var estatusTemp = comprobanteBAL.EstatusAnteSAT(
                                 CLS_gMaestraInfo.RFCEmisor,
                                 CLS_gMaestraInfo.RFCReceptor,
                                 montoTotal, uuid
@@ -572,7 +572,7 @@ namespace AuditaNET.Forms
 
                         var reportParameters = new ArrayList();
                         var ids = string.Empty;
-                        var qRCodeBAL = new CLS_QRCodeBAL();
+                        var qrCodeBAL = new CLS_QRCodeBAL();
                         // The same type ID is used to insert the QR codes and to delete them after
                         // printing, so both calls must stay in step.
                         var tipoPolizaId = CurrentSatellite == SatelliteType.AuditaNET ? 99 : 98;
@@ -592,7 +592,7 @@ namespace AuditaNET.Forms
                             // Rows with no comprobante entity get no QR code but still appear in
                             // the ID list.
                             if (gComprobanteInfo != null)
-                                qRCodeBAL.BuildAndInsertQRCode(tipoPolizaId, CLS_gMaestraInfo.ID, CLS_gMaestraInfo.Total,
+                                qrCodeBAL.BuildAndInsertQRCode(tipoPolizaId, CLS_gMaestraInfo.ID, CLS_gMaestraInfo.Total,
                                     CLS_gMaestraInfo.TipoDeCambio,
                                     CLS_gMaestraInfo.VersionCFDI, gComprobanteInfo.SelloCFD,
                                     CLS_gMaestraInfo.RFCEmisor, CLS_gMaestraInfo.RFCReceptor,
@@ -612,7 +612,7 @@ namespace AuditaNET.Forms
                         finally
                         {
                             // QR codes are temporary and exist only for the duration of the report.
-                            qRCodeBAL.DeleteQRCode(tipoPolizaId, ids);
+                            qrCodeBAL.DeleteQRCode(tipoPolizaId, ids);
                         }
                         TempGridCheckMarkSelection.ClearSelection();
                     }
