@@ -46,11 +46,12 @@ namespace AuditaNET.Tests
         }
     }
 
-    /// <summary>Closes the modal windows a job opens and keeps the names of their classes.</summary>
+    /// <summary>Closes the modal windows a job opens and keeps the names of their classes and their titles.</summary>
     internal sealed class DialogCloser : IDisposable
     {
         private readonly Timer ticker = new Timer { Interval = 200 };
         public readonly List<string> Windows = new List<string>();
+        public readonly List<string> Titles = new List<string>();
 
         public DialogCloser()
         {
@@ -59,6 +60,7 @@ namespace AuditaNET.Tests
                 foreach (Form dialog in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
                 {
                     Windows.Add(dialog.GetType().FullName);
+                    Titles.Add(dialog.Text);
                     dialog.DialogResult = DialogResult.Cancel;
                     dialog.Close();
                 }

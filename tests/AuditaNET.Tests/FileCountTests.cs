@@ -1,7 +1,5 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
-using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
@@ -24,19 +22,8 @@ namespace AuditaNET.Tests
             AuditaNETTests.Within(120, () =>
             {
                 program.SignIn();
-                var shown = new List<string>();
-                using (var ticker = new Timer { Interval = 200 })
+                using (var closer = new DialogCloser())
                 {
-                    ticker.Tick += (s, e) =>
-                    {
-                        foreach (Form dialog in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToList())
-                        {
-                            shown.Add(dialog.Text);
-                            dialog.DialogResult = DialogResult.Cancel;
-                            dialog.Close();
-                        }
-                    };
-                    ticker.Start();
                     var window = new AuditaNET.Forms.Utilerias.xANU310010 { Ruta = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) };
                     window.Show();
                     Application.DoEvents();
@@ -47,9 +34,9 @@ namespace AuditaNET.Tests
                         Application.DoEvents();
                         System.Threading.Thread.Sleep(100);
                     }
+                    // the error's message, and no "finished" message after it on the closed window
+                    Assert.Equal(new[] { "Error" }, closer.Titles);
                 }
-                // the error's message, and no "finished" message after it on the closed window
-                Assert.Equal(new[] { "Error" }, shown);
             });
         }
     }
