@@ -22,7 +22,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer.CatalogosCFDI
         public const string BookNameDet = "UsoCFDISAT_DET";
 
         private const string CatalogoExcelFileName = "UsoCFDI4_0.xlsx";
-        private const string CatalogosSATWebFolder = "http://catalogos.example/catalogosSAT/";
+        private const string CatalogosSATWebFolder = "https://catalogos.example/catalogosSAT/";
 
         public string ConnectionString { get; set; }
 
