@@ -78,7 +78,7 @@ namespace AuditaNET.Forms.SATWSProcess
         /// </summary>
         /// <param name="value">Valor a escapar.</param>
         /// <returns>Valor escapado.</returns>
-        private static string EscapeCmdArg(object value)
+        internal static string EscapeCmdArg(object value)
         {
             // A null value becomes an empty argument. Each cmd.exe metacharacter gets a caret so
             // it reaches the program as literal text. For example, a&b%c becomes a^&b^%c.
