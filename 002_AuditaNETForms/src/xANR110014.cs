@@ -120,9 +120,9 @@ namespace AuditaNET.Forms
 
                 if (userPermissions != null)
                 {
-                    // Masking runs only when the user holds at least one of permissions 0, 1 or 2.
+                    // Masking runs when the user lacks at least one of permissions 0, 1 or 2.
                     // Index 0 governs Clientes, 1 Proveedores and 2 Recibos de Nómina.
-                    if (userPermissions[0] || userPermissions[1] || userPermissions[2])
+                    if (!userPermissions[0] || !userPermissions[1] || !userPermissions[2])
                     {
                         foreach (DataRow row in dtComprobantes.Rows)
                         {

@@ -179,10 +179,10 @@ namespace AuditaNET.Forms
                 var permisos = _permissionBal.GetUserPermissionsOverAuditaNet();
                 if (permisos != null)
                 {
-                    // Masking only runs when the user holds at least one of the first three flags.
+                    // Masking only runs when the user lacks at least one of the first three flags.
                     // It rewrites RFC and RazonSocial with "*****" in place. Other handlers use
                     // that exact text to refuse viewing or downloading the row.
-                    if (permisos[0] || permisos[1] || permisos[2])
+                    if (!permisos[0] || !permisos[1] || !permisos[2])
                     {
                         foreach (DataRow dr in dtSource.Rows)
                         {

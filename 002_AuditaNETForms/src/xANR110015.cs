@@ -91,7 +91,7 @@ namespace AuditaNET.Forms
             // The three flags are per origin: 0 is customers, 1 is suppliers, 2 is payroll
             // receipts. A row whose origin the user may not see keeps its statuses but loses its
             // party identity.
-            if (Permissions != null && (Permissions[0] || Permissions[1] || Permissions[2]))
+            if (Permissions != null && (!Permissions[0] || !Permissions[1] || !Permissions[2]))
             {
                 foreach (DataRow dr in Dt.Rows)
                 {

@@ -159,10 +159,10 @@ namespace AuditaNET.Forms
                 LORVAVEX.EVRERA.Classes.CLS_PERMISOS permisos = new CLS_PermissionBAL().GetUserPermissionsOverAuditaNet();
                 if (permisos != null)
                 {
-                    // Masking only runs when the user holds at least one of flags 0 to 2. Each row
+                    // Masking only runs when the user lacks at least one of flags 0 to 2. Each row
                     // whose origin lacks its flag has RFC and RazonSocial replaced by five
                     // asterisks.
-                    if (permisos[0] || permisos[1] || permisos[2])
+                    if (!permisos[0] || !permisos[1] || !permisos[2])
                     {
                         foreach (DataRow r in _dtCFDIs.Rows)
                         {

@@ -104,7 +104,7 @@ namespace AuditaNET.Forms
                 // origin the user lacks rights to get RFC and RazonSocial overwritten with
                 // "*****". The view, report and download handlers look for that exact text to
                 // refuse the document.
-                if (ClientesPermission[0] || ClientesPermission[1] || ClientesPermission[2])
+                if (!ClientesPermission[0] || !ClientesPermission[1] || !ClientesPermission[2])
                 {
                     foreach (DataRow oDr in dTable.Rows)
                     {

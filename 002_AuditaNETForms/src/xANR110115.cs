@@ -153,10 +153,10 @@ namespace AuditaNET.Forms
             LORVAVEX.EVRERA.Classes.CLS_PERMISOS permisos = bsPermission.GetUserPermissionsOverAuditaNet();
             if (permisos != null)
             {
-                // Masking runs only when the user holds at least one of the three view
+                // Masking runs only when the user lacks at least one of the three view
                 // permissions. Each origin is then masked on its own when its permission is
                 // missing.
-                if (permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_CLIENTES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_PROVEEDORES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_NOMINA])
+                if (!permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_CLIENTES] || !permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_PROVEEDORES] || !permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_NOMINA])
                 {
                     foreach (DataRow dr in dt.Rows)
                     {
@@ -183,8 +183,8 @@ namespace AuditaNET.Forms
                     }
                 }
             }
-            // Totals are refreshed only under the same permission condition. Otherwise the count
-            // labels keep their previous text.
+            // Totals are refreshed only when the user holds at least one of the three view
+            // permissions. Otherwise the count labels keep their previous text.
             if (permisos != null && (permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_CLIENTES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_PROVEEDORES] || permisos[(int)LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.AUDITANET_ACCESS.VER_COMPROBANTES_NOMINA]))
             {
                 GetTotals();

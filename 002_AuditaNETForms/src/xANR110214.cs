@@ -149,11 +149,11 @@ namespace AuditaNET.Forms
             LORVAVEX.EVRERA.Classes.CLS_PERMISOS _PERMISOS = PermissionBAL.GetUserPermissionsOverAuditaNet();
             if (!ReferenceEquals(_PERMISOS, null))
             {
-                // A user with at least one origin permission gets RFC and RazonSocial replaced by
+                // A user who lacks at least one origin permission gets RFC and RazonSocial replaced by
                 // "*****" on rows of the origins they lack. The view, download and report actions
                 // refuse any row whose RFC is exactly "*****", so the marker text must stay
                 // identical in every place.
-                if (_PERMISOS[0] || _PERMISOS[1] || _PERMISOS[2])
+                if (!_PERMISOS[0] || !_PERMISOS[1] || !_PERMISOS[2])
                 {
                     foreach(DataRow dataRow in dtComprobantes.Rows)
                     {
@@ -231,7 +231,7 @@ namespace AuditaNET.Forms
                 LORVAVEX.EVRERA.Classes.CLS_PERMISOS _PERMISOS = PermissionBAL.GetUserPermissionsOverAuditaNet();
                 if (!ReferenceEquals(_PERMISOS, null))
                 {
-                    if (_PERMISOS[0] || _PERMISOS[1] || _PERMISOS[2])
+                    if (!_PERMISOS[0] || !_PERMISOS[1] || !_PERMISOS[2])
                     {
                         foreach (DataRow dataRow in dtComprobantes.Rows)
                         {
