@@ -1,5 +1,6 @@
 Imports System.Xml
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
+Imports LORVAVEX.EVRERA.BusinessLayer
 
 Public NotInheritable Class ConnectionSettingsForm
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
@@ -23,7 +24,7 @@ Public NotInheritable Class ConnectionSettingsForm
                     DatabaseEdit.EditValue = sds.Tables("Datos").Rows(0).Item("Servidor")
                     UserEdit.EditValue = sds.Tables("Datos").Rows(0).Item("Tabla")
                     InstanceEdit.EditValue = sds.Tables("Datos").Rows(0).Item("Puerto")
-                    PasswordEdit.EditValue = sds.Tables("Datos").Rows(0).Item("Usuario")
+                    PasswordEdit.EditValue = CLS_Encryption.AES256_Decrypt(Convert.ToString(sds.Tables("Datos").Rows(0).Item("Usuario")))
 
                     SourceEdit.EditValue = sds.Tables("Servidor").Rows(0).Item("Fecha")
                     TargetEdit.EditValue = sds.Tables("Servidor").Rows(0).Item("Configuracion")
@@ -60,7 +61,7 @@ Public NotInheritable Class ConnectionSettingsForm
                 wr.WriteElementString("Servidor", CStr(DatabaseEdit.EditValue))
                 wr.WriteElementString("Tabla", CStr(UserEdit.EditValue))
                 wr.WriteElementString("Puerto", CStr(InstanceEdit.EditValue))
-                wr.WriteElementString("Usuario", CStr(PasswordEdit.EditValue))
+                wr.WriteElementString("Usuario", CLS_Encryption.AES256_Encrypt(CStr(PasswordEdit.EditValue)))
                 wr.WriteEndElement()
                 wr.WriteStartElement("Servidor")
                 wr.WriteElementString("Fecha", CStr(SourceEdit.EditValue))

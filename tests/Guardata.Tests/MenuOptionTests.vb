@@ -203,6 +203,77 @@ Public Class MenuOptionTests
         Assert.NotNull(Files.GetFileAttach(Stored, False))
     End Sub
 
+    ''' <summary>CONFIGIMPORTTH's window, its connection typed and saved: the file it writes in the working directory does not hold the password, and the window opened again shows it.</summary>
+    <Fact>
+    Public Sub The_view_import_settings_store_the_password_encrypted_and_show_it_again()
+        InNewFolder(Sub(Folder)
+                        Dim Messages As New List(Of String), Shown As Object = Nothing
+                        RunSearching(Of Forms.xSYSALIX400010)("CONFIGIMPORTTH", Messages, Sub(Window)
+                                                                                               Fill(Window, New Dictionary(Of String, String) From {{"txtservidor", "localhost"}, {"cmbProtocolo", "TCP"}, {"txtPuerto", "1521"}, {"txtNombreServicio", "TH"}, {"txtDB", "lector"}, {"txtpassword", "Clave#1"}, {"EmitidosTextEdit", "VW_EMITIDOS"}})
+                                                                                               GetType(Forms.xSYSALIX400010).GetMethod("GuardarBarButtonItem_ItemClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                                                                                           End Sub)
+                        Assert.DoesNotContain("Clave#1", File.ReadAllText(Path.Combine(Folder, "THImportFromViewConfig.xml")))
+                        RunSearching(Of Forms.xSYSALIX400010)("CONFIGIMPORTTH", Messages, Sub(Window) Shown = Editor(Window, "txtpassword").EditValue)
+                        Assert.Equal("Clave#1", Shown)
+                    End Sub)
+    End Sub
+
+    ''' <summary>IMPORTTH on a connection to the stand-in's System database stored as CONFIGIMPORTTH's window stores it (the password encrypted): the import signs in and reads its view, an empty table, without a message.</summary>
+    <Fact>
+    Public Sub The_view_import_signs_in_with_the_stored_password()
+        Dim View As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("gMaestra")
+        InNewFolder(Sub(Folder)
+                        File.WriteAllText(Path.Combine(Folder, "THImportFromViewConfig.xml"), String.Format("<Importation><ConfigDataBase><HOST>localhost</HOST><PROTOCOL>TCP</PROTOCOL><PORT>{0}</PORT><SERVICE_NAME>System</SERVICE_NAME><User_Id>{1}</User_Id><Password>{2}</Password></ConfigDataBase><ConfigImport><Emitidos>{3}</Emitidos></ConfigImport></Importation>",
+                                                                                             StandIn.Port, SqlServerStandIn.User, LORVAVEX.EVRERA.BusinessLayer.CLS_Encryption.AES256_Encrypt(SqlServerStandIn.Password), View))
+                        Dim Messages As New List(Of String)
+                        RunSearching(Of Forms.xSYSALIX410010)("IMPORTTH", Messages, Sub(Window) GetType(Forms.xSYSALIX410010).GetMethod("ImportSimpleButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing}))
+                        Assert.Empty(Messages)
+                    End Sub)
+    End Sub
+
+    ''' <summary>The connection settings window (no option of this build opens it), saved: DAT_Servidor.xml in the working directory does not hold the password, and the window opened again shows it.</summary>
+    <Fact>
+    Public Sub The_connection_settings_store_the_password_encrypted_and_show_it_again()
+        InNewFolder(Sub(Folder)
+                        Using Window As New ConnectionSettingsForm(), Closer As New DialogCloser()
+                            Window.Show()
+                            Fill(Window, New Dictionary(Of String, String) From {{"ServerEdit", "SQL"}, {"ProviderCombo", "servidor"}, {"DatabaseEdit", "1433"}, {"UserEdit", "Contable"}, {"InstanceEdit", "lector"}, {"PasswordEdit", "Clave#1"}, {"SourceEdit", "C:\Origen"}})
+                            GetType(ConnectionSettingsForm).GetMethod("SaveItem_ItemClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Window, {Nothing, Nothing})
+                        End Using
+                        Assert.DoesNotContain("Clave#1", File.ReadAllText(Path.Combine(Folder, "DAT_Servidor.xml")))
+                        Using Window As New ConnectionSettingsForm()
+                            Window.Show()
+                            Assert.Equal("Clave#1", Editor(Window, "PasswordEdit").EditValue)
+                        End Using
+                    End Sub)
+    End Sub
+
+    ''' <summary>Runs Job with a new folder as the working directory, where these windows keep their settings files; the working directory before is set back and the folder removed.</summary>
+    Private Shared Sub InNewFolder(ByVal Job As Action(Of String))
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "guardata-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Folder)
+        Dim Before As String = Environment.CurrentDirectory
+        Try
+            Environment.CurrentDirectory = Folder
+            Job(Folder)
+        Finally
+            Environment.CurrentDirectory = Before
+            Directory.Delete(Folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>A window's editor by the name its code gives it (the connection settings' controls bear other names).</summary>
+    Private Shared Function Editor(ByVal Window As Form, ByVal Name As String) As DevExpress.XtraEditors.BaseEdit
+        Return CType(Window.GetType().GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Window), DevExpress.XtraEditors.BaseEdit)
+    End Function
+
+    ''' <summary>Types the values into the window's editors, by their names.</summary>
+    Private Shared Sub Fill(ByVal Window As Form, ByVal Values As Dictionary(Of String, String))
+        For Each Value As KeyValuePair(Of String, String) In Values
+            Editor(Window, Value.Key).EditValue = Value.Value
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         LORVAVEX.EVRERA.GLOBAL.CONFIG = Nothing
         LORVAVEX.EVRERA.GLOBAL.gUsuario = Nothing

@@ -1,5 +1,6 @@
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
+Imports LORVAVEX.EVRERA.BusinessLayer
 Namespace Forms
 Public Class xSYSALIX400010
     Private Const FileName As String = "THImportFromViewConfig.xml"
@@ -17,7 +18,7 @@ Public Class xSYSALIX400010
                 txtPuerto.EditValue = dsXml.Tables("ConfigDataBase").Rows(0).Item("PORT")
                 txtNombreServicio.EditValue = dsXml.Tables("ConfigDataBase").Rows(0).Item("SERVICE_NAME")
                 txtDB.EditValue = dsXml.Tables("ConfigDataBase").Rows(0).Item("User_Id")
-                txtpassword.EditValue = dsXml.Tables("ConfigDataBase").Rows(0).Item("Password")
+                txtpassword.EditValue = CLS_Encryption.AES256_Decrypt(Convert.ToString(dsXml.Tables("ConfigDataBase").Rows(0).Item("Password")))
 
                 EmitidosTextEdit.EditValue = dsXml.Tables("ConfigImport").Rows(0).Item("Emitidos")
                 RecibidosTextEdit.EditValue = dsXml.Tables("ConfigImport").Rows(0).Item("Recibidos")
@@ -45,7 +46,7 @@ Public Class xSYSALIX400010
                     writer.WriteElementString("PORT", txtPuerto.EditValue)
                     writer.WriteElementString("SERVICE_NAME", txtNombreServicio.EditValue)
                     writer.WriteElementString("User_Id", txtDB.EditValue)
-                    writer.WriteElementString("Password", txtpassword.EditValue)
+                    writer.WriteElementString("Password", CLS_Encryption.AES256_Encrypt(txtpassword.EditValue))
                     writer.WriteEndElement()
 
                     writer.WriteStartElement("ConfigImport")

@@ -1,5 +1,6 @@
 Imports LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
+Imports LORVAVEX.EVRERA.BusinessLayer
 
 Namespace Forms
 ''' <summary>
@@ -37,7 +38,7 @@ Public Class xSYSALIX410010
             Config.ReadXml(FileName)
             Dim Server As DataRow = Config.Tables("ConfigDataBase").Rows(0)
             Dim Views As DataRow = Config.Tables("ConfigImport").Rows(0)
-            Dim ConnectionString As String = CLS_ImportTHFromView_BAL.GetConnectionString(CStr(Server("PROTOCOL")), CStr(Server("HOST")), CStr(Server("PORT")), CStr(Server("SERVICE_NAME")), CStr(Server("User_Id")), CStr(Server("Password")))
+            Dim ConnectionString As String = CLS_ImportTHFromView_BAL.GetConnectionString(CStr(Server("PROTOCOL")), CStr(Server("HOST")), CStr(Server("PORT")), CStr(Server("SERVICE_NAME")), CStr(Server("User_Id")), CLS_Encryption.AES256_Decrypt(CStr(Server("Password"))))
             Dim Results As New DataTable
             Results.Columns.Add("Vista")
             Results.Columns.Add("UUID")
