@@ -24,16 +24,37 @@ namespace AuditaNET.Tests
             this.db = db;
         }
 
+        /// <summary>A window's field by name; null when the window has none.</summary>
         private static object Field(object owner, string name)
         {
-            return owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+            var field = owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Public);
+            return field == null ? null : field.GetValue(owner);
         }
 
         /// <summary>
-        /// Runs ANAI as the user would: January 2024, Buscar, yes to the confirmation; hands back the grid's rows, the
-        /// five totals (right, SAT only, company only, different, all) and every message the window showed.
+        /// Signs in as admin and installs what the audit windows read: the books of the two masters and of the general
+        /// configuration, its first configuration and the AuditaNET rights.
         /// </summary>
-        private static (DataTable Rows, string Totals, List<string> Messages) Audit()
+        internal static void Install(ProgramDatabase db)
+        {
+            LORVAVEX.EVRERA.GLOBAL.CONFIG = null;
+            Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(new[] { "admin", "admin", "ANAI" }, db.Folder));
+            var names = new[] { "gMaestraSAT", "gMaestra", "SATBrowserConfig" };
+            foreach (var book in new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ChkAuditaNET().GetDefaultBookStruct().Where(b => b != null && names.Contains(b.Book.Name)))
+            {
+                bool made = false;
+                new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(book, ref made);
+            }
+            new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().FillDefaultDAtabase();
+            new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyAuditaNetPermissions();
+        }
+
+        /// <summary>
+        /// Opens an audit window and searches as the user would: January 2024, Buscar, yes to the confirmation; hands
+        /// back the grid's rows, the five totals (right, SAT only, company only, different, all) and every message the
+        /// window showed.
+        /// </summary>
+        internal static (DataTable Rows, string Totals, List<string> Messages) Audit<T>(Action open) where T : Form
         {
             DataTable rows = null;
             string totals = null;
@@ -53,26 +74,30 @@ namespace AuditaNET.Tests
                         box.Close();
                         return;
                     }
-                    var window = forms.OfType<AuditaNET.Forms.xANR110014New>().FirstOrDefault();
+                    var window = forms.OfType<T>().FirstOrDefault();
                     if (window == null) return;
                     bool failed = messages.Any(m => !m.Contains("¿Desea continuar?"));
                     if (!searched && !failed)
                     {
-                        if (Field(window, "CallBack") == null) return;   // its load ends making CallBack
+                        // a window that has a CallBack ends its load making it
+                        if (window.GetType().GetField("CallBack", BindingFlags.NonPublic | BindingFlags.Instance) != null && Field(window, "CallBack") == null) return;
                         searched = true;
-                        ((DevExpress.XtraEditors.SpinEdit)Field(window, "AnioSpinEdit")).EditValue = 2024;
-                        ((DevExpress.XtraEditors.ComboBoxEdit)Field(window, "MonthComboBoxEdit")).SelectedIndex = 0;
+                        // the windows of a date range (ANAI2, ANEJ) keep the dates they open with
+                        var year = Field(window, "AnioSpinEdit") as DevExpress.XtraEditors.SpinEdit;
+                        if (year != null) year.EditValue = 2024;
+                        var month = Field(window, "MonthComboBoxEdit") as DevExpress.XtraEditors.ComboBoxEdit;
+                        if (month != null) month.SelectedIndex = 0;
                         window.BeginInvoke((Action)((Button)Field(window, "SearchSimpleButton")).PerformClick);
                         return;
                     }
                     var data = ((DevExpress.XtraGrid.GridControl)Field(window, "gridControl1")).DataSource as DataTable;
                     if (!failed && (data == null || data.Rows.Count == 0) && ++waits < 300) return;
                     rows = data;
-                    totals = string.Join(",", new[] { "Correctos", "SoloSAT", "SoloEmpresa", "Diferentes", "Todos" }.Select(n => ((Control)Field(window, n + "labelControl")).Text));
+                    totals = string.Join(",", new[] { "Correctos", "SoloSAT", "SoloEmpresa", "Diferentes", "Todos" }.Select(n => (Field(window, n + "labelControl") as Control)?.Text));
                     window.Close();
                 };
                 ticker.Start();
-                new CLS_MenuOptions("ANAI").PerformOption();
+                open();
             }
             return (rows, totals, messages);
         }
@@ -82,16 +107,7 @@ namespace AuditaNET.Tests
         {
             AuditaNETTests.Within(240, () =>
             {
-                LORVAVEX.EVRERA.GLOBAL.CONFIG = null;
-                Assert.Equal(string.Empty, new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.Classes.CLS_Execute().Login(new[] { "admin", "admin", "ANAI" }, db.Folder));
-                var names = new[] { "gMaestraSAT", "gMaestra", "SATBrowserConfig" };
-                foreach (var book in new LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer.ChkAuditaNET().GetDefaultBookStruct().Where(b => b != null && names.Contains(b.Book.Name)))
-                {
-                    bool made = false;
-                    new LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book().VerifyBookStruct(book, ref made);
-                }
-                new SATProcessCore.BusinessLayer.CLS_GeneralConfig_BAL().FillDefaultDAtabase();
-                new LORVAVEX.MINETRA.Satelites.Guardata.Core.BusinessLayer.CLS_PermissionBAL().VerifyAuditaNetPermissions();
+                Install(db);
                 var books = new LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA();
                 string cs = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString;
                 foreach (var row in new[] {
@@ -105,7 +121,7 @@ namespace AuditaNET.Tests
                 // a second opening finds the procedure and its table type in place
                 for (int opening = 0; opening < 2; opening++)
                 {
-                    var audit = Audit();
+                    var audit = Audit<AuditaNET.Forms.xANR110014New>(new CLS_MenuOptions("ANAI").PerformOption);
                     Assert.Single(audit.Messages);
                     Assert.Contains("¿Desea continuar?", audit.Messages[0]);
                     Assert.Equal(new[] { "U-1", "U-2", "U-3", "U-4" }, audit.Rows.Rows.Cast<DataRow>().Select(r => (string)r["UUID"]));
