@@ -450,7 +450,7 @@ Partial Public NotInheritable Class BookExportForm2
 			Dim aw As New CLS_ComprobanteBAL
 			Dim ax As New CLS_gMaestraBAL
 
-			ab = String.Empty
+			ab = aw.EstatusAnteSAT(aa.RFCEmisor, aa.RFCReceptor, ap, aa.uuid)
 
 			Select Case ab
 				Case CommonsResGuardata.GetStringResource("a334379308"), CommonsResGuardata.GetStringResource("a334379303")

@@ -271,7 +271,7 @@ Partial Public Class BulkXmlImportForm
 
             Dim CFDBAL2 As New CLS_gMaestraBAL 'creamos objeto
 
-            Dim est As String = ""
+            Dim est As String = gBAL.EstatusAnteSAT(ComprobanteInfo.RFCEmisor, ComprobanteInfo.RFCReceptor, total, ComprobanteInfo.uuid)
 
             ' Only VIGENTE and CANCELADO count as a checked status. Any other value skips the
             ' update below and counts the document in cont.

@@ -354,7 +354,7 @@ Partial Public Class ComprobanteImportForm
             Total = dtEncabezado.Rows(0).Item("total").ToString
             Dim CBL As New CLS_ComprobanteBAL
             Dim CL As New CLS_gMaestraBAL
-            Dim sEstatus As String = ""
+            Dim sEstatus As String = CBL.EstatusAnteSAT(maestraObj.RFCEmisor, maestraObj.RFCReceptor, Total, maestraObj.uuid)
             If sEstatus = "VIGENTE" Or sEstatus = "CANCELADO" Then
                 bExisteCambio = True
                 If sEstatus = "VIGENTE" Then

@@ -451,7 +451,7 @@ Partial Public Class ComprobanteImportForm2
 
             Dim GComprobante As New CLS_gComprobanteBAL With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
             Dim GMaestra As New CLS_gMaestraBAL With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
-            Dim nEstadoCFDI = ""
+            Dim nEstadoCFDI = New CLS_ComprobanteBAL().EstatusAnteSAT(gMaestraInfo.RFCEmisor, gMaestraInfo.RFCReceptor, RFCEmisor, gMaestraInfo.uuid)
 
             If nEstadoCFDI = "VIGENTE" Or nEstadoCFDI = "CANCELADO" Then
 

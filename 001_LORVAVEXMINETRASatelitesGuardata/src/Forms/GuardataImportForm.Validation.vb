@@ -364,7 +364,7 @@ Partial Public Class GuardataImportForm
                             ' the current culture.
                             Dim MontoT As Decimal = (dt.Rows(0).Item("total").ToString)
 
-                            Dim Estatus As String = ""
+                            Dim Estatus As String = ComprobanteBAL.EstatusAnteSAT(gMaestraInfoX.RFCEmisor, gMaestraInfoX.RFCReceptor, MontoT, gMaestraInfoX.uuid)
 
                             'REVISA    estatus='Cancelado' para marcar Cancelado
                             If Estatus = "VIGENTE" Or Estatus = "CANCELADO" Then
