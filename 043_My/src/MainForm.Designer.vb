@@ -98,6 +98,7 @@ Partial Class MainForm
 		Me.DescriptionBox.CharacterCasing = System.Windows.Forms.CharacterCasing.Upper
 		Me.DescriptionBox.Location = New System.Drawing.Point(120, 48)
 		Me.DescriptionBox.Name = "txtClave"
+		Me.DescriptionBox.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
 		Me.DescriptionBox.Size = New System.Drawing.Size(304, 21)
 		Me.DescriptionBox.TabIndex = 3
 		Me.DescriptionBox.Text = ""
