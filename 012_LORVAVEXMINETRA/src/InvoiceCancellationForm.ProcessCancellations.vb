@@ -364,11 +364,12 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                         lSsManager.SetWaitFormDescription(Global.ResourceStrings.a(-1354081268))
 
                                         ' The reason is set before accepting so the same text goes
-                                        ' to the web service and the notification.
+                                        ' to the web service and the notification. As in
+                                        ' ProcessCancellations, only production reaches the web service.
                                         lObjComprobanteInfo.MotivoCancelacion = Global.ResourceStrings.a(-1354088323)
                                         Dim lBolRechazoTMP As CLS_CancelacionCFDI = New CLS_CancelacionCFDI()
                                         InitializeCfdiServices(lBolRechazoTMP)
-                                        lBolRechazoTMP.AceptarCancelacion(lObjComprobanteInfo.UUID, lObjComprobanteInfo.MotivoCancelacion)
+                                        If lGeneralConfigInfo IsNot Nothing AndAlso lGeneralConfigInfo.CFDIEnProduccion Then lBolRechazoTMP.AceptarCancelacion(lObjComprobanteInfo.UUID, lObjComprobanteInfo.MotivoCancelacion)
 
                                         ' The caller's dictionary is modified in place, with one
                                         ' list of UUIDs per RFC.

@@ -59,7 +59,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                         psTipoComprobante = CStr(dt.Rows(i)(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.Cancelacion, "tipo_comprobante", "tipo_comprobante")))
                                         ActivateProjectByRfc(psTipoComprobante)
                                         Dim _GeneralConfigBAL As CLS_GeneralConfigBAL = New CLS_GeneralConfigBAL()
-                                        _GeneralConfigBAL.LoadGeneralConfiguracion()
+                                        Dim _GeneralConfig = _GeneralConfigBAL.LoadGeneralConfiguracion()
                                         Dim _comprobanteBAL As CLS_ComprobanteBAL = New CLS_ComprobanteBAL()
                                         ' When the lookup returns Nothing the row is skipped.
                                         Dim cancelacionSeleccionada As CLS_FacturasCancelacion_Info = New CLS_FacturasCancelacion_BAL().GetCancelacionInfo(dt.Rows(i)("UUID").ToString())
@@ -77,8 +77,9 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                                 ' The rejection call sits outside the inner Try, so
                                                 ' a failure here ends the whole loop through the
                                                 ' outer Catch. Later rows are not processed and the
-                                                ' grid is not reloaded.
-                                                Call cancelacionCFDI.RechazarCancelacion(cancelacionSeleccionada.UUID, cancelacionSeleccionada.MotivoCancelacion)
+                                                ' grid is not reloaded. As in ProcessCancellations, only
+                                                ' production reaches the web service.
+                                                If _GeneralConfig IsNot Nothing AndAlso _GeneralConfig.CFDIEnProduccion Then Call cancelacionCFDI.RechazarCancelacion(cancelacionSeleccionada.UUID, cancelacionSeleccionada.MotivoCancelacion)
                                                 Dim psErrorNotificacion As String = Nothing
                                                 ' Only the notification is guarded. Once the
                                                 ' rejection has been sent, a failed email is
@@ -121,7 +122,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                                         psTipoComprobante = CStr(dt.Rows(i)(If(_cancellationType = CLS_FacturasCancelacion_Info.eTipoCancelacion.Cancelacion, "tipo_comprobante", "tipo_comprobante")))
                                                         ActivateProjectByRfc(psTipoComprobante)
                                                         Dim _GeneralConfigBAL As CLS_GeneralConfigBAL = New CLS_GeneralConfigBAL()
-                                                        _GeneralConfigBAL.LoadGeneralConfiguracion()
+                                                        Dim _GeneralConfig = _GeneralConfigBAL.LoadGeneralConfiguracion()
                                                         Dim _comprobanteBAL As CLS_ComprobanteBAL = New CLS_ComprobanteBAL()
                                                         Dim cancelacionSeleccionada As CLS_FacturasCancelacion_Info = New CLS_FacturasCancelacion_BAL().GetCancelacionInfo(dt.Rows(i)("UUID").ToString())
                                                         If (cancelacionSeleccionada IsNot Nothing) Then
@@ -132,7 +133,7 @@ Partial Public NotInheritable Class InvoiceCancellationForm
                                                                 Dim cancelacionCFDI As CLS_CancelacionCFDI = New CLS_CancelacionCFDI()
                                                                 Dim cancelacionsBAL As CLS_Cancelacion_BAL = New CLS_Cancelacion_BAL()
                                                                 Call InitializeCfdiServices(cancelacionCFDI)
-                                                                Call cancelacionCFDI.RechazarCancelacion(cancelacionSeleccionada.UUID, cancelacionSeleccionada.MotivoCancelacion)
+                                                                If _GeneralConfig IsNot Nothing AndAlso _GeneralConfig.CFDIEnProduccion Then Call cancelacionCFDI.RechazarCancelacion(cancelacionSeleccionada.UUID, cancelacionSeleccionada.MotivoCancelacion)
                                                                 Dim psErrorNotificacion As String = Nothing
                                                                 Try
                                                                     cancelacionSeleccionada.FechaCancelacion = DateTime.Now
