@@ -138,6 +138,52 @@ namespace AuditaNETCore.Tests
             Assert.Equal("Cancelado", voucher["InformacionSAT"]);
         }
 
+        [Fact]
+        public void APayrollReceiptSavedAgainKeepsTheApostrophesOfItsNamesAndXml()
+        {
+            // the master and the voucher header of a payroll receipt imported before, which the save updates
+            const string master = "FechaTimbradoSAT FolioSAT OrigenSAT IdPDFSAT RazonSocialEmisorSAT RazonSocialReceptorSAT RFCEmisorSAT RFCReceptorSAT SerieSAT " +
+                "SubtotalSAT TotalSAT TipoComprobanteSAT AgrupacionIdSAT AñoSAT MesSAT CanceladoSAT MonedaSAT TipoDeCambioSAT InformacionSAT IsValidSAT ClaveNominaSAT " +
+                "TipoNominaSAT PeriodicidadPagoSAT FechaPagoSAT FechaFacturacionSAT CanceladoContabilizadoSAT AcuseCanceladoSAT IvaSAT uuidSAT DescuentoSAT ISHPorcentajeSAT " +
+                "ISHImporteSAT VersionCFDISAT FormaDePagoSAT MetodoDePagoSAT LugarExpedicionSAT XMLSAT FHA_CAMBIO ULTIMOUSR";
+            const string header = "CVE_ENC CVE_BLOQ FHA_CAMBIO ULTIMOUSR CantidadConLetraSAT CondicionesDePagoSAT DescuentoSAT EmisorCalleSAT EmisorCodigoPostalSAT " +
+                "EmisorColoniaSAT EmisorEstadoSAT EmisorMunicipioSAT EmisorNoExteriorSAT EmisorPaisSAT EmisorRazonSocialSAT EmisorRFCSAT FechaTimbradoSAT FolioSAT " +
+                "FormaDePagoSAT IdgMaestraSAT IvaSAT SATNoCertificadoSAT ReceptorCalleSAT ReceptorCodigoPostalSAT ReceptorColoniaSAT ReceptorEstadoSAT ReceptorMunicipioSAT " +
+                "ReceptorNoExteriorSAT ReceptorPaisSAT ReceptorRazonSocialSAT ReceptorRFCSAT SelloCFDSAT SATSelloSAT SerieSAT SubtotalSAT TotalSAT ConfirmacionSAT " +
+                "TipoRelacionSAT CfdiRelacionadoUUIDSAT ReceptorResidenciafiscalSAT ReceptorNumRegIdTribSAT ReceptorUsoCFDISAT UUIDSAT";
+            Func<string, string> columns = names => string.Join(", ", names.Split(' ').Select(c => c + " NVARCHAR(4000)"));
+            SqlHelper.ExecuteNonQuery("DROP TABLE gMaestraSAT", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE gMaestraSAT (NUM_DOC INT, " + columns(master) + ")", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO gMaestraSAT (NUM_DOC, OrigenSAT, TipoComprobanteSAT, uuidSAT) VALUES (9, 'Nomina', 'N', 'N-1')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE NomEnc (Num_Doc INT, " + columns(header) + ")", cs);
+            SqlHelper.ExecuteNonQuery("INSERT INTO NomEnc (Num_Doc, UUIDSAT) VALUES (20, 'N-1')", cs);
+            SqlHelper.ExecuteNonQuery("CREATE TABLE NomDet (Num_Doc INT); CREATE TABLE NomTras (IdComprobante INT); CREATE TABLE NomRet (IdComprobante INT)", cs);
+            GLOBAL.gUsuario = new LORVAVEX.EVRERA.Classes.CLS_USUARIO { Login = "admin", Iniciales = "ADM" };
+            try
+            {
+                var receipt = new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo
+                {
+                    Origen = "Nomina", TipoComprobante = "N", uuid = "N-1", RazonSocialEmisor = "Ferretería O'Brien", RazonSocialReceptor = "José D'Angelo",
+                    XML = "<Comprobante Version='3.3' Serie='N' />"
+                };
+                var dal = new CLS_gMaestraSAT_DAL { ConnectionString = cs };
+                string error = dal.Save5(receipt, new LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo { UUID = "N-1" },
+                    new System.Collections.Generic.List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_ImpuestosTrasladosInfo>(),
+                    new System.Collections.Generic.List<LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects.CLS_ImpuestosRetencionesInfo>(),
+                    "NomTras", "NomRet", "NomEnc", "NomDet", new System.Collections.Generic.List<CFDLib.Entities.Complementos.Nomina12.NominaEntity> { new CFDLib.Entities.Complementos.Nomina12.NominaEntity() },
+                    "", null, "1.2");
+                Assert.Equal("", error);
+                DataRow stored = Assert.Single(SqlHelper.ExecuteDatatable("SELECT RazonSocialEmisorSAT, RazonSocialReceptorSAT, XMLSAT FROM gMaestraSAT", cs).Rows.Cast<DataRow>());
+                Assert.Equal("Ferretería O'Brien", stored["RazonSocialEmisorSAT"]);
+                Assert.Equal("José D'Angelo", stored["RazonSocialReceptorSAT"]);
+                Assert.Equal("<Comprobante Version='3.3' Serie='N' />", stored["XMLSAT"]);
+            }
+            finally
+            {
+                GLOBAL.gUsuario = null;
+            }
+        }
+
         private static string[] Uuids(DataTable table)
         {
             var result = new string[table.Rows.Count];

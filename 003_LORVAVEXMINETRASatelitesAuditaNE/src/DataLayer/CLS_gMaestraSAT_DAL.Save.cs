@@ -45,9 +45,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             var ImpuestosTrasladosTableName = headerTable.GetHeaderTableName("Aud_ImpuestosTraslados");
             var ImpuestosRetenidosTableName = headerTable.GetHeaderTableName("Aud_ImpuestosRetenciones");
 
-            // Null text fields become empty strings here. The Replace calls below, and the quoted
-            // literals, need a non-null value for RazonSocialEmisor, RazonSocialReceptor and
-            // AcuseCancelado.
+            // Null text fields become empty strings here, for the quoted literals below
+            // (RazonSocialEmisor, RazonSocialReceptor and AcuseCancelado among them).
             MaestraInfo.RazonSocialEmisor = MaestraInfo.RazonSocialEmisor != null ? MaestraInfo.RazonSocialEmisor : "";
             MaestraInfo.RazonSocialReceptor = MaestraInfo.RazonSocialReceptor != null ? MaestraInfo.RazonSocialReceptor : "";
             MaestraInfo.Serie = MaestraInfo.Serie != null ? MaestraInfo.Serie : "";
@@ -86,8 +85,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sql.Append($"{FN.Folio} = '{SqlText(MaestraInfo.Folio)}',");
             sql.Append($"{FN.Origen} = '{Funciones.sqlEscape(MaestraInfo.Origen)}',");
             sql.Append($"{FN.IdPDF} = {MaestraInfo.IdPDF},");
-            sql.Append($"{FN.RazonSocialEmisor} = '{ Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''"))}',");
-            sql.Append($"{FN.RazonSocialReceptor} = '{Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''"))}',");
+            sql.Append($"{FN.RazonSocialEmisor} = '{ Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor)}',");
+            sql.Append($"{FN.RazonSocialReceptor} = '{Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor)}',");
             sql.Append($"{FN.RFCEmisor} = '{Funciones.sqlEscape(MaestraInfo.RFCEmisor)}',");
             sql.Append($"{FN.RFCReceptor} = '{Funciones.sqlEscape(MaestraInfo.RFCReceptor)}',");
             sql.Append($"{FN.Serie} = '{SqlText(MaestraInfo.Serie)}',");
@@ -112,14 +111,14 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sql.Append($"{FN.FechaPago} = '{fechaPago}',");
             sql.Append($"{FN.FechaFacturacion} = '{MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss")}',");
             sql.Append($"{FN.CanceladoContabilizado} = {(MaestraInfo.CanceladoContabilizado ? "1" : "0")},");
-            sql.Append($"{FN.AcuseCancelado} = '{Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''"))}',");
+            sql.Append($"{FN.AcuseCancelado} = '{Funciones.sqlEscape(MaestraInfo.AcuseCancelado)}',");
             sql.Append($"{FN.Iva} = {MaestraInfo.Iva},");
             sql.Append($"{FN.uuid} = '{SqlText(MaestraInfo.uuid)}',");
             sql.Append($"{FN.Descuento} = {MaestraInfo.Descuento},");
             sql.Append($"{FN.ISHPorcentaje} = {MaestraInfo.ISHPorcentaje},");
             sql.Append($"{FN.ISHImporte} = {MaestraInfo.ISHImporte},");
             sql.Append($"{FN.VersionCFDI} = '{SqlText(MaestraInfo.VersionCFDI)}',");
-            sql.Append($"{FN.XML} = '{Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''"))}',");
+            sql.Append($"{FN.XML} = '{Funciones.sqlEscape(MaestraInfo.XML)}',");
             // FHA_CAMBIO here uses the client clock, while the comprobante and payment sections
             // use the server's getdate().
             sql.Append($"FHA_CAMBIO='{DateTime.Now.ToString("yyyy-MM-dd H:mm:ss")}', ULTIMOUSR='{GLOBAL.gUsuario.Iniciales}'");
@@ -144,12 +143,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             // New headers start with NUMDOCPADRE and BLQPADRE at 0.
             sql.Append("CVE_BLOQ,FHA_ALTA,USUARIO,NUMDOCPADRE,BLQPADRE,NUM_DOC");
             sql.AppendLine(")VALUES(");
-            sql.Append($"'{MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss")}','{SqlText(MaestraInfo.Folio)}','{Funciones.sqlEscape(MaestraInfo.Origen)}',{MaestraInfo.IdPDF},'{Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''"))}',");
-            sql.Append($"'{Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''"))}','{Funciones.sqlEscape(MaestraInfo.RFCEmisor)}','{Funciones.sqlEscape(MaestraInfo.RFCReceptor)}','{SqlText(MaestraInfo.Serie)}',{MaestraInfo.Subtotal},");
-            sql.Append($"{MaestraInfo.Total},'{SqlText(MaestraInfo.uuid)}','{Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''"))}','{Funciones.sqlEscape(MaestraInfo.TipoComprobante)}',{MaestraInfo.AgrupacionId},");
+            sql.Append($"'{MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss")}','{SqlText(MaestraInfo.Folio)}','{Funciones.sqlEscape(MaestraInfo.Origen)}',{MaestraInfo.IdPDF},'{Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor)}',");
+            sql.Append($"'{Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor)}','{Funciones.sqlEscape(MaestraInfo.RFCEmisor)}','{Funciones.sqlEscape(MaestraInfo.RFCReceptor)}','{SqlText(MaestraInfo.Serie)}',{MaestraInfo.Subtotal},");
+            sql.Append($"{MaestraInfo.Total},'{SqlText(MaestraInfo.uuid)}','{Funciones.sqlEscape(MaestraInfo.XML)}','{Funciones.sqlEscape(MaestraInfo.TipoComprobante)}',{MaestraInfo.AgrupacionId},");
             sql.Append($"{MaestraInfo.Año},'{SqlText(MaestraInfo.Mes)}',{(MaestraInfo.Cancelado ? "1" : "0")},'{Funciones.sqlEscape(MaestraInfo.Moneda)}',{MaestraInfo.TipoDeCambio},");
             sql.Append($"'{Funciones.sqlEscape(MaestraInfo.Informacion)}',{(MaestraInfo.IsValid ? "1" : "0")},'{Funciones.sqlEscape(Convert.ToString(MaestraInfo.ClaveNomina))}','{Funciones.sqlEscape(Convert.ToString(MaestraInfo.TipoNomina))}','{Funciones.sqlEscape(Convert.ToString(MaestraInfo.PeriodicidadPago))}',");
-            sql.Append($"'{fechaPago}','{MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss")}',{(MaestraInfo.CanceladoContabilizado ? "1" : "0")},'{Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''"))}',{MaestraInfo.Descuento},{MaestraInfo.ISHPorcentaje},{MaestraInfo.ISHImporte},{MaestraInfo.Iva},'{SqlText(Convert.ToString(MaestraInfo.VersionCFDI))}',");
+            sql.Append($"'{fechaPago}','{MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss")}',{(MaestraInfo.CanceladoContabilizado ? "1" : "0")},'{Funciones.sqlEscape(MaestraInfo.AcuseCancelado)}',{MaestraInfo.Descuento},{MaestraInfo.ISHPorcentaje},{MaestraInfo.ISHImporte},{MaestraInfo.Iva},'{SqlText(Convert.ToString(MaestraInfo.VersionCFDI))}',");
             sql.Append($"@BookId,'{DateTime.Now.ToString("yyyy-MM-dd H:mm:ss")}','{GLOBAL.gUsuario.Iniciales}',0,0,@IdMaestra");
             sql.AppendLine(")");
             sql.AppendLine($"update dbconf_bloq set fol_act = fol_act + 1 where cve_bloq = @BookId");

@@ -96,8 +96,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.Append(fMaestraSAT.Folio + " = '" + Funciones.sqlEscape(MaestraInfo.Folio) + "',");
             SQLString.Append(fMaestraSAT.Origen + " = '" + Funciones.sqlEscape(MaestraInfo.Origen) + "',");
             SQLString.Append(fMaestraSAT.IdPDF + " = " + MaestraInfo.IdPDF + ",");
-            SQLString.Append(fMaestraSAT.RazonSocialEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-            SQLString.Append(fMaestraSAT.RazonSocialReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "',");
+            SQLString.Append(fMaestraSAT.RazonSocialEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+            SQLString.Append(fMaestraSAT.RazonSocialReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "',");
             SQLString.Append(fMaestraSAT.RFCEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "',");
             SQLString.Append(fMaestraSAT.RFCReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "',");
             SQLString.Append(fMaestraSAT.Serie + " = '" + Funciones.sqlEscape(MaestraInfo.Serie) + "',");
@@ -118,7 +118,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.Append(fMaestraSAT.FechaPago + " = " + FechaPago + ",");
             SQLString.Append(fMaestraSAT.FechaFacturacion + " = '" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "',");
             SQLString.Append(fMaestraSAT.CanceladoContabilizado + " = " + ((MaestraInfo.CanceladoContabilizado) ? "1" : "0") + ",");
-            SQLString.Append(fMaestraSAT.AcuseCancelado + " = '" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "',");
+            SQLString.Append(fMaestraSAT.AcuseCancelado + " = '" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "',");
             SQLString.Append(fMaestraSAT.Iva + " = " + MaestraInfo.Iva + ",");
             SQLString.Append(fMaestraSAT.uuid + " = '" + Funciones.sqlEscape(MaestraInfo.uuid) + "',");
             SQLString.Append(fMaestraSAT.Descuento + " = " + MaestraInfo.Descuento + ",");
@@ -129,7 +129,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.Append(fMaestraSAT.MetodoDePago + " = '" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.MetodoDePago)) + "',");
             SQLString.Append(fMaestraSAT.MontoPago + " = " + MaestraInfo.MontoPago + ",");
             SQLString.Append(fMaestraSAT.LugarExpedicion + " = '" + Funciones.sqlEscape(MaestraInfo.LugarExpedicion) + "',");
-            SQLString.Append(fMaestraSAT.XML + " = '" + Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "',");
+            SQLString.Append(fMaestraSAT.XML + " = '" + Funciones.sqlEscape(MaestraInfo.XML) + "',");
             SQLString.Append("FHA_CAMBIO='" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "', ULTIMOUSR='" + GLOBAL.gUsuario.Iniciales + "'");
             SQLString.AppendLine("WHERE " + fMaestraSAT.uuid + "='" + Funciones.sqlEscape(MaestraInfo.uuid) + "'");
             SQLString.AppendLine("end");
@@ -146,12 +146,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.Append(fMaestraSAT.FechaPago + "," + fMaestraSAT.FechaFacturacion + "," + fMaestraSAT.CanceladoContabilizado + "," + fMaestraSAT.AcuseCancelado + "," + fMaestraSAT.Descuento + "," + fMaestraSAT.ISHPorcentaje + "," + fMaestraSAT.ISHImporte + "," + fMaestraSAT.Iva + "," + fMaestraSAT.VersionCFDI + "," + fMaestraSAT.FormaDePago + "," + fMaestraSAT.MetodoDePago + "," + fMaestraSAT.MontoPago + "," + fMaestraSAT.LugarExpedicion + ",");
             SQLString.Append("CVE_BLOQ,FHA_ALTA,USUARIO,NUMDOCPADRE,BLQPADRE,NUM_DOC");
             SQLString.AppendLine(")VALUES(");
-            SQLString.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + Funciones.sqlEscape(MaestraInfo.Folio) + "','" + Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-            SQLString.Append("'" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "','" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + Funciones.sqlEscape(MaestraInfo.Serie) + "'," + MaestraInfo.Subtotal + ",");
-            SQLString.Append("" + MaestraInfo.Total + ",'" + Funciones.sqlEscape(MaestraInfo.uuid) + "','" + Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "','" + Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId + ",");
+            SQLString.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + Funciones.sqlEscape(MaestraInfo.Folio) + "','" + Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+            SQLString.Append("'" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + Funciones.sqlEscape(MaestraInfo.Serie) + "'," + MaestraInfo.Subtotal + ",");
+            SQLString.Append("" + MaestraInfo.Total + ",'" + Funciones.sqlEscape(MaestraInfo.uuid) + "','" + Funciones.sqlEscape(MaestraInfo.XML) + "','" + Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId + ",");
             SQLString.Append("" + MaestraInfo.Año + ",'" + MaestraInfo.Mes + "'," + ((MaestraInfo.Cancelado) ? "1" : "0") + ",'" + Funciones.sqlEscape(MaestraInfo.Moneda) + "'," + MaestraInfo.TipoDeCambio + ",");
             SQLString.Append("'" + Funciones.sqlEscape(MaestraInfo.Informacion) + "'," + ((MaestraInfo.IsValid) ? "1" : "0") + ",'" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.ClaveNomina)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.TipoNomina)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.PeriodicidadPago)) + "',");
-            SQLString.Append(FechaPago + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + ((MaestraInfo.CanceladoContabilizado) ? "1" : "0") + ",'" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "'," + MaestraInfo.Descuento + "," + MaestraInfo.ISHPorcentaje + "," + MaestraInfo.ISHImporte + "," + MaestraInfo.Iva + ",'" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.VersionCFDI)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.FormaDePago)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.MetodoDePago)) + "'," + MaestraInfo.MontoPago + ",'" + Funciones.sqlEscape(MaestraInfo.LugarExpedicion) + "',");
+            SQLString.Append(FechaPago + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + ((MaestraInfo.CanceladoContabilizado) ? "1" : "0") + ",'" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "'," + MaestraInfo.Descuento + "," + MaestraInfo.ISHPorcentaje + "," + MaestraInfo.ISHImporte + "," + MaestraInfo.Iva + ",'" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.VersionCFDI)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.FormaDePago)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.MetodoDePago)) + "'," + MaestraInfo.MontoPago + ",'" + Funciones.sqlEscape(MaestraInfo.LugarExpedicion) + "',");
             SQLString.Append("@BookId,'" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "','" + GLOBAL.gUsuario.Iniciales + "',0,0,@IdMaestra");
             SQLString.AppendLine(")");
             SQLString.AppendLine("update dbconf_bloq set fol_act = fol_act + 1 where cve_bloq = @BookId");

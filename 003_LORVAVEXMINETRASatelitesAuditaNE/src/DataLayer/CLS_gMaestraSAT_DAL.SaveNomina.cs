@@ -90,8 +90,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     str.Append(MaestraSATFieldNames.Folio + " = '" + SqlText(MaestraInfo.Folio) + "',");
                     str.Append(MaestraSATFieldNames.Origen + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Origen) + "',");
                     str.Append(MaestraSATFieldNames.IdPDF + " = " + MaestraInfo.IdPDF + ",");
-                    str.Append(MaestraSATFieldNames.RazonSocialEmisor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-                    str.Append(MaestraSATFieldNames.RazonSocialReceptor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "',");
+                    str.Append(MaestraSATFieldNames.RazonSocialEmisor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+                    str.Append(MaestraSATFieldNames.RazonSocialReceptor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "',");
                     str.Append(MaestraSATFieldNames.RFCEmisor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "',");
                     str.Append(MaestraSATFieldNames.RFCReceptor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "',");
                     str.Append(MaestraSATFieldNames.Serie + " = '" + SqlText(MaestraInfo.Serie) + "',");
@@ -112,7 +112,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     str.Append(MaestraSATFieldNames.FechaPago + " = " + edmftim + ",");
                     str.Append(MaestraSATFieldNames.FechaFacturacion + " = '" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "',");
                     str.Append(MaestraSATFieldNames.CanceladoContabilizado + string.Format(" = {0}", (MaestraInfo.CanceladoContabilizado ? "1" : "0")) + ",");
-                    str.Append(MaestraSATFieldNames.AcuseCancelado + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "',");
+                    str.Append(MaestraSATFieldNames.AcuseCancelado + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "',");
                     str.Append(MaestraSATFieldNames.Iva + " = " + MaestraInfo.Iva + ",");
                     str.Append(MaestraSATFieldNames.uuid + " = '" + SqlText(MaestraInfo.uuid) + "',");
                     str.Append(MaestraSATFieldNames.Descuento + " = " + MaestraInfo.Descuento + ",");
@@ -122,7 +122,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     str.Append(MaestraSATFieldNames.FormaDePago + " = '" + SqlText(MaestraInfo.FormaDePago) + "',");
                     str.Append(MaestraSATFieldNames.MetodoDePago + " = '" + SqlText(MaestraInfo.MetodoDePago) + "',");
                     str.Append(MaestraSATFieldNames.LugarExpedicion + " = '" + SqlText(MaestraInfo.LugarExpedicion) + "',");
-                    str.Append(MaestraSATFieldNames.XML + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "',");
+                    str.Append(MaestraSATFieldNames.XML + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML) + "',");
                     str.Append("FHA_CAMBIO='" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "', ULTIMOUSR='" + LORVAVEX.EVRERA.GLOBAL.gUsuario.Iniciales + "'");
                     str.AppendLine("WHERE " + MaestraSATFieldNames.uuid + "='" + SqlText(MaestraInfo.uuid) + "'");
                     str.AppendLine("end");
@@ -138,13 +138,13 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     str.Append(MaestraSATFieldNames.FechaPago + "," + MaestraSATFieldNames.FechaFacturacion + "," + MaestraSATFieldNames.CanceladoContabilizado + "," + MaestraSATFieldNames.AcuseCancelado + "," + MaestraSATFieldNames.Descuento + "," + MaestraSATFieldNames.ISHPorcentaje + "," + MaestraSATFieldNames.ISHImporte + "," + MaestraSATFieldNames.Iva + "," + MaestraSATFieldNames.VersionCFDI + "," + MaestraSATFieldNames.FormaDePago + "," + MaestraSATFieldNames.MetodoDePago + "," + MaestraSATFieldNames.LugarExpedicion + ",");
                     str.Append("CVE_BLOQ,FHA_ALTA,USUARIO,NUMDOCPADRE,BLQPADRE,NUM_DOC");
                     str.AppendLine(")VALUES(");
-                    str.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "'" + ",'" + SqlText(MaestraInfo.Folio) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-                    str.Append("'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "'");
+                    str.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "'" + ",'" + SqlText(MaestraInfo.Folio) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+                    str.Append("'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "'");
                     str.Append(",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + SqlText(MaestraInfo.Serie) + "'," + MaestraInfo.Subtotal + ",");
-                    str.Append(MaestraInfo.Total + ",'" + SqlText(MaestraInfo.uuid) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId + ",");
+                    str.Append(MaestraInfo.Total + ",'" + SqlText(MaestraInfo.uuid) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId + ",");
                     str.Append(MaestraInfo.Año + ",'" + SqlText(MaestraInfo.Mes) + "'," + ((MaestraInfo.Cancelado) ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Moneda) + "'," + MaestraInfo.TipoDeCambio + ",");
                     str.Append("'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Informacion) + "'" + "," + ((MaestraInfo.IsValid) ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(Convert.ToString(MaestraInfo.ClaveNomina)) + "'" + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(Convert.ToString(MaestraInfo.TipoNomina)) + "'" + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(Convert.ToString(MaestraInfo.PeriodicidadPago)) + "',");
-                    str.Append(edmftim + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'" + "," + ((MaestraInfo.CanceladoContabilizado) ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "'" + "," + MaestraInfo.Descuento + "," + MaestraInfo.ISHPorcentaje + "," + MaestraInfo.ISHImporte + "," + MaestraInfo.Iva + ",'" + SqlText(MaestraInfo.VersionCFDI) + "','" + SqlText(MaestraInfo.FormaDePago) + "','" + SqlText(MaestraInfo.MetodoDePago) + "','" + SqlText(MaestraInfo.LugarExpedicion) + "',");
+                    str.Append(edmftim + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'" + "," + ((MaestraInfo.CanceladoContabilizado) ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "'" + "," + MaestraInfo.Descuento + "," + MaestraInfo.ISHPorcentaje + "," + MaestraInfo.ISHImporte + "," + MaestraInfo.Iva + ",'" + SqlText(MaestraInfo.VersionCFDI) + "','" + SqlText(MaestraInfo.FormaDePago) + "','" + SqlText(MaestraInfo.MetodoDePago) + "','" + SqlText(MaestraInfo.LugarExpedicion) + "',");
                     str.Append("@BookId,'" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "','" + LORVAVEX.EVRERA.GLOBAL.gUsuario.Iniciales + "',0,0,@IdMaestra");
                     str.AppendLine(")");
 

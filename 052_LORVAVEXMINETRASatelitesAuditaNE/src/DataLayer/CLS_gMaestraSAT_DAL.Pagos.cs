@@ -63,7 +63,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sb.Append(FieldNames.Origen + " = '" + Funciones.sqlEscape(MaestraInfo.Origen) + "',");
             sb.Append(FieldNames.IdPDF + " = " + MaestraInfo.IdPDF + ",");
             sb.Append(FieldNames.RazonSocialEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'","''")) + "',");
-            sb.Append(FieldNames.RazonSocialReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "',");
+            sb.Append(FieldNames.RazonSocialReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "',");
             sb.Append(FieldNames.RFCEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "',");
             sb.Append(FieldNames.RFCReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "',");
             sb.Append(FieldNames.Serie + " = '" + EscapeText(MaestraInfo.Serie) + "',");
@@ -84,7 +84,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sb.Append(FieldNames.FechaPago + " = " + fechaPago + ",");
             sb.Append(FieldNames.FechaFacturacion + " = '" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "',");
             sb.Append(FieldNames.CanceladoContabilizado + String.Format(" = {0},", MaestraInfo.CanceladoContabilizado ? "1" : "0"));
-            sb.Append(FieldNames.AcuseCancelado + " = '" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "',");
+            sb.Append(FieldNames.AcuseCancelado + " = '" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "',");
             sb.Append(FieldNames.Iva + " = " + MaestraInfo.Iva + ",");
             sb.Append(FieldNames.uuid + " = '" + EscapeText(MaestraInfo.uuid) + "',");
             sb.Append(FieldNames.Descuento + " = " + MaestraInfo.Descuento + ",");
@@ -97,7 +97,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sb.Append(FieldNames.LugarExpedicion + " = '" + Funciones.sqlEscape(MaestraInfo.LugarExpedicion) + "',");
             if (MaestraInfo.uuid.Length == 36)
             {
-                sb.Append(FieldNames.XML + " = '" + Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "',");
+                sb.Append(FieldNames.XML + " = '" + Funciones.sqlEscape(MaestraInfo.XML) + "',");
             }
             sb.Append("FHA_CAMBIO='" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "', ULTIMOUSR='" + GLOBAL.gUsuario.Iniciales + "'");
             sb.AppendLine("WHERE " + FieldNames.uuid + "='" + EscapeText(MaestraInfo.uuid) + "'");
@@ -123,17 +123,17 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             sb.Append(FieldNames.MetodoDePago + "," + FieldNames.MontoPago + "," + FieldNames.LugarExpedicion + ",");
             sb.Append("CVE_BLOQ,FHA_ALTA,USUARIO,NUMDOCPADRE,BLQPADRE,NUM_DOC");
             sb.AppendLine(")VALUES(");
-            sb.Append("'"+MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + EscapeText(MaestraInfo.Folio) + "','" + Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-            sb.Append("'" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "','" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + EscapeText(MaestraInfo.Serie) + "'," + MaestraInfo.Subtotal + ",");
+            sb.Append("'"+MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + EscapeText(MaestraInfo.Folio) + "','" + Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+            sb.Append("'" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + EscapeText(MaestraInfo.Serie) + "'," + MaestraInfo.Subtotal + ",");
             sb.Append(MaestraInfo.Total + ",'" + EscapeText(MaestraInfo.uuid) + "','");
             if (MaestraInfo.uuid.Length == 36)
             {
-                sb.Append(Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "','");
+                sb.Append(Funciones.sqlEscape(MaestraInfo.XML) + "','");
             }
             sb.Append(Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId + ",");
             sb.Append(MaestraInfo.Año + ",'" + EscapeText(MaestraInfo.Mes) + "'," + (MaestraInfo.Cancelado ? "1" : "0") + ",'" + Funciones.sqlEscape(MaestraInfo.Moneda) + "'," + MaestraInfo.TipoDeCambio + ",");
             sb.Append("'" + Funciones.sqlEscape(MaestraInfo.Informacion) + "'," + (MaestraInfo.IsValid ? "1" : "0") + ",'" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.ClaveNomina)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.TipoNomina)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.PeriodicidadPago)) + "',");
-            sb.Append(fechaPago + ",'"+ MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + (MaestraInfo.CanceladoContabilizado? "1":"0") + ",'" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) +"',"+ MaestraInfo.Descuento + ","+ MaestraInfo.ISHPorcentaje+","+ MaestraInfo.ISHImporte+","+ MaestraInfo.Iva+",'"+ EscapeText(Convert.ToString(MaestraInfo.VersionCFDI))+"','"+ EscapeText(Convert.ToString(MaestraInfo.FormaDePago))+"','" + EscapeText(Convert.ToString(MaestraInfo.MetodoDePago))+"',"+ MaestraInfo.MontoPago+",'"+ EscapeText(MaestraInfo.LugarExpedicion) +"',");
+            sb.Append(fechaPago + ",'"+ MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + (MaestraInfo.CanceladoContabilizado? "1":"0") + ",'" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado) +"',"+ MaestraInfo.Descuento + ","+ MaestraInfo.ISHPorcentaje+","+ MaestraInfo.ISHImporte+","+ MaestraInfo.Iva+",'"+ EscapeText(Convert.ToString(MaestraInfo.VersionCFDI))+"','"+ EscapeText(Convert.ToString(MaestraInfo.FormaDePago))+"','" + EscapeText(Convert.ToString(MaestraInfo.MetodoDePago))+"',"+ MaestraInfo.MontoPago+",'"+ EscapeText(MaestraInfo.LugarExpedicion) +"',");
             sb.Append("@BookId,'" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "','" + GLOBAL.gUsuario.Iniciales + "',0,0,@IdMaestra");
             sb.AppendLine(")");
             

@@ -82,8 +82,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.Append(o.Folio + " = '" + EscapeSqlLiteral(MaestraInfo.Folio) + "',");
             SQLString.Append(o.Origen + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Origen) + "',");
             SQLString.Append(o.IdPDF + " = " + MaestraInfo.IdPDF.ToString() + ",");
-            SQLString.Append(o.RazonSocialEmisor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-            SQLString.Append(o.RazonSocialReceptor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "',");
+            SQLString.Append(o.RazonSocialEmisor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+            SQLString.Append(o.RazonSocialReceptor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "',");
             SQLString.Append(o.RFCEmisor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "',");
             SQLString.Append(o.RFCReceptor + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "',");
             SQLString.Append(o.Serie + " = '" + EscapeSqlLiteral(MaestraInfo.Serie) + "',");
@@ -104,7 +104,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.Append(o.FechaPago + " = " + FechaPagoFormat + ",");
             SQLString.Append(o.FechaFacturacion + " = '" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "',");
             SQLString.Append(string.Format("{0} = {1},", o.CanceladoContabilizado, MaestraInfo.CanceladoContabilizado ? "1" : "0"));
-            SQLString.Append(o.AcuseCancelado + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "',");
+            SQLString.Append(o.AcuseCancelado + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "',");
             SQLString.Append(o.Iva + " = " + MaestraInfo.Iva.ToString() + ",");
             SQLString.Append(o.uuid + " = '" + EscapeSqlLiteral(MaestraInfo.uuid) + "',");
             SQLString.Append(o.Descuento + " = " + (_montoDescuento != 0 ? _montoDescuento : MaestraInfo.Descuento).ToString() + ",");
@@ -116,7 +116,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
             SQLString.Append(o.MontoPago + " = " + MaestraInfo.MontoPago.ToString() + ",");
             SQLString.Append(o.LugarExpedicion + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.LugarExpedicion) + "',");
             if (MaestraInfo.uuid.Length == 36)
-            { SQLString.Append(o.XML + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "',"); }
+            { SQLString.Append(o.XML + " = '" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML) + "',"); }
 
             SQLString.Append("FHA_CAMBIO='" + System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "', ULTIMOUSR='" + LORVAVEX.EVRERA.GLOBAL.gUsuario.Iniciales + "'");
             SQLString.AppendLine("WHERE " + o.uuid + "='" + EscapeSqlLiteral(MaestraInfo.uuid) + "'");
@@ -140,15 +140,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
             SQLString.Append("CVE_BLOQ,FHA_ALTA,USUARIO,NUMDOCPADRE,BLQPADRE,NUM_DOC");
             SQLString.AppendLine(")VALUES(");
-            SQLString.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + EscapeSqlLiteral(MaestraInfo.Folio) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF.ToString() + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-            SQLString.Append("'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + EscapeSqlLiteral(MaestraInfo.Serie) + "'," + (_montoTotalOtrosPagos != 0 ? _montoTotalOtrosPagos : MaestraInfo.Subtotal).ToString() + ",");
+            SQLString.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + EscapeSqlLiteral(MaestraInfo.Folio) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF.ToString() + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+            SQLString.Append("'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + EscapeSqlLiteral(MaestraInfo.Serie) + "'," + (_montoTotalOtrosPagos != 0 ? _montoTotalOtrosPagos : MaestraInfo.Subtotal).ToString() + ",");
             SQLString.Append((_montoSubtotal != 0 ? _montoSubtotal : MaestraInfo.Total).ToString() + ",'" + EscapeSqlLiteral(MaestraInfo.uuid) + "','");
             if (MaestraInfo.uuid.Length == 36)
-            { SQLString.Append(LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "','"); }
+            { SQLString.Append(LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.XML) + "','"); }
             SQLString.Append(LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId.ToString() + ",");
             SQLString.Append(MaestraInfo.Año.ToString() + ",'" + EscapeSqlLiteral(MaestraInfo.Mes) + "'," + (MaestraInfo.Cancelado ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Moneda) + "'," + MaestraInfo.TipoDeCambio.ToString() + ",");
             SQLString.Append("'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.Informacion) + "'," + (MaestraInfo.IsValid ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(System.Convert.ToString(MaestraInfo.ClaveNomina)) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(System.Convert.ToString(MaestraInfo.TipoNomina)) + "','" + LORVAVEX.EVRERA.Funciones.sqlEscape(System.Convert.ToString(MaestraInfo.PeriodicidadPago)) + "',");
-            SQLString.Append(FechaPagoFormat + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + (MaestraInfo.CanceladoContabilizado ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "'," + (_montoDescuento != 0 ? _montoDescuento : MaestraInfo.Descuento).ToString() + "," + MaestraInfo.ISHPorcentaje.ToString() + "," + MaestraInfo.ISHImporte.ToString() + "," + MaestraInfo.Iva.ToString() + ",'" + EscapeSqlLiteral(MaestraInfo.VersionCFDI) + "','" + EscapeSqlLiteral(MaestraInfo.FormaDePago) + "','" + EscapeSqlLiteral(MaestraInfo.MetodoDePago) + "'," + MaestraInfo.MontoPago.ToString() + ",'" + EscapeSqlLiteral(MaestraInfo.LugarExpedicion) + "',");
+            SQLString.Append(FechaPagoFormat + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + (MaestraInfo.CanceladoContabilizado ? "1" : "0") + ",'" + LORVAVEX.EVRERA.Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "'," + (_montoDescuento != 0 ? _montoDescuento : MaestraInfo.Descuento).ToString() + "," + MaestraInfo.ISHPorcentaje.ToString() + "," + MaestraInfo.ISHImporte.ToString() + "," + MaestraInfo.Iva.ToString() + ",'" + EscapeSqlLiteral(MaestraInfo.VersionCFDI) + "','" + EscapeSqlLiteral(MaestraInfo.FormaDePago) + "','" + EscapeSqlLiteral(MaestraInfo.MetodoDePago) + "'," + MaestraInfo.MontoPago.ToString() + ",'" + EscapeSqlLiteral(MaestraInfo.LugarExpedicion) + "',");
             SQLString.Append("@BookId,'" + System.DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "','" + LORVAVEX.EVRERA.GLOBAL.gUsuario.Iniciales + "',0,0,@IdMaestra");
             SQLString.AppendLine(")");
             SQLString.AppendLine("update dbconf_bloq set fol_act = fol_act + 1 where cve_bloq = @BookId");

@@ -72,8 +72,8 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.Append(FieldNames.Folio + " = '" + SqlText(MaestraInfo.Folio) + "',");
                     sb.Append(FieldNames.Origen + " = '" + Funciones.sqlEscape(MaestraInfo.Origen) + "',");
                     sb.Append(FieldNames.IdPDF + " = " + MaestraInfo.IdPDF + ",");
-                    sb.Append(FieldNames.RazonSocialEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-                    sb.Append(FieldNames.RazonSocialReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "',");
+                    sb.Append(FieldNames.RazonSocialEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+                    sb.Append(FieldNames.RazonSocialReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "',");
                     sb.Append(FieldNames.RFCEmisor + " = '" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "',");
                     sb.Append(FieldNames.RFCReceptor + " = '" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "',");
                     sb.Append(FieldNames.Serie + " = '" + SqlText(MaestraInfo.Serie) + "',");
@@ -94,7 +94,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.Append(FieldNames.FechaPago + " = " + fechaPago + ",");
                     sb.Append(FieldNames.FechaFacturacion + " = '" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "',");
                     sb.Append(string.Format("{0} = {1},", FieldNames.CanceladoContabilizado, MaestraInfo.CanceladoContabilizado ? "1" : "0"));
-                    sb.Append(FieldNames.AcuseCancelado + " = '" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "',");
+                    sb.Append(FieldNames.AcuseCancelado + " = '" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "',");
                     sb.Append(FieldNames.Iva + " = " + MaestraInfo.Iva + ",");
                     sb.Append(FieldNames.uuid + " = '" + SqlText(MaestraInfo.uuid) + "',");
                     sb.Append(FieldNames.Descuento + " = " + MaestraInfo.Descuento + ",");
@@ -104,7 +104,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.Append(FieldNames.FormaDePago + " = '" + SqlText(MaestraInfo.FormaDePago) + "',");
                     sb.Append(FieldNames.MetodoDePago + " = '" + SqlText(MaestraInfo.MetodoDePago) + "',");
                     sb.Append(FieldNames.LugarExpedicion + " = '" + SqlText(MaestraInfo.LugarExpedicion) + "',");
-                    sb.Append(FieldNames.XML + " = '" + Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "',");
+                    sb.Append(FieldNames.XML + " = '" + Funciones.sqlEscape(MaestraInfo.XML) + "',");
                     sb.Append("FHA_CAMBIO='" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "', ULTIMOUSR='" + GLOBAL.gUsuario.Iniciales + "'");
                     sb.AppendLine("WHERE " + FieldNames.uuid + "='" + SqlText(MaestraInfo.uuid) + "'");
                     sb.AppendLine("end");
@@ -121,12 +121,12 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
                     sb.Append(FieldNames.FechaPago + "," + FieldNames.FechaFacturacion + "," + FieldNames.CanceladoContabilizado + "," + FieldNames.AcuseCancelado + "," + FieldNames.Descuento + "," + FieldNames.ISHPorcentaje + "," + FieldNames.ISHImporte + "," + FieldNames.Iva + "," + FieldNames.VersionCFDI + "," + FieldNames.FormaDePago + "," + FieldNames.MetodoDePago + "," + FieldNames.LugarExpedicion + ",");
                     sb.Append("CVE_BLOQ,FHA_ALTA,USUARIO,NUMDOCPADRE,BLQPADRE,NUM_DOC");
                     sb.AppendLine(")VALUES(");
-                    sb.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + SqlText(MaestraInfo.Folio) + "','" + Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor.Replace("'", "''")) + "',");
-                    sb.Append("'" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor.Replace("'", "''")) + "','" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + SqlText(MaestraInfo.Serie) + "'," + MaestraInfo.Subtotal + ",");
-                    sb.Append(MaestraInfo.Total + ",'" + SqlText(MaestraInfo.uuid) + "','" + Funciones.sqlEscape(MaestraInfo.XML.Replace("'", "''")) + "','" + Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId + ",");
+                    sb.Append("'" + MaestraInfo.FechaTimbrado.ToString("yyyy-MM-dd H:mm:ss") + "','" + SqlText(MaestraInfo.Folio) + "','" + Funciones.sqlEscape(MaestraInfo.Origen) + "'," + MaestraInfo.IdPDF + ",'" + Funciones.sqlEscape(MaestraInfo.RazonSocialEmisor) + "',");
+                    sb.Append("'" + Funciones.sqlEscape(MaestraInfo.RazonSocialReceptor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCEmisor) + "','" + Funciones.sqlEscape(MaestraInfo.RFCReceptor) + "','" + SqlText(MaestraInfo.Serie) + "'," + MaestraInfo.Subtotal + ",");
+                    sb.Append(MaestraInfo.Total + ",'" + SqlText(MaestraInfo.uuid) + "','" + Funciones.sqlEscape(MaestraInfo.XML) + "','" + Funciones.sqlEscape(MaestraInfo.TipoComprobante) + "'," + MaestraInfo.AgrupacionId + ",");
                     sb.Append(MaestraInfo.Año + ",'" + SqlText(MaestraInfo.Mes) + "'," + (MaestraInfo.Cancelado ? "1" : "0") + ",'" + Funciones.sqlEscape(MaestraInfo.Moneda) + "'," + MaestraInfo.TipoDeCambio + ",");
                     sb.Append("'" + Funciones.sqlEscape(MaestraInfo.Informacion) + "'," + (MaestraInfo.IsValid ? "1" : "0") + ",'" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.ClaveNomina)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.TipoNomina)) + "','" + Funciones.sqlEscape(Convert.ToString(MaestraInfo.PeriodicidadPago)) + "',");
-                    sb.Append(fechaPago + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + (MaestraInfo.CanceladoContabilizado ? "1" : "0") + ",'" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado.Replace("'", "''")) + "'," + MaestraInfo.Descuento + "," + MaestraInfo.ISHPorcentaje + "," + MaestraInfo.ISHImporte + "," + MaestraInfo.Iva + ",'" + SqlText(MaestraInfo.VersionCFDI) + "','" + SqlText(MaestraInfo.FormaDePago) + "','" + SqlText(MaestraInfo.MetodoDePago) + "','" + SqlText(MaestraInfo.LugarExpedicion) + "',");
+                    sb.Append(fechaPago + ",'" + MaestraInfo.FechaFacturacion.ToString("yyyy-MM-dd H:mm:ss") + "'," + (MaestraInfo.CanceladoContabilizado ? "1" : "0") + ",'" + Funciones.sqlEscape(MaestraInfo.AcuseCancelado) + "'," + MaestraInfo.Descuento + "," + MaestraInfo.ISHPorcentaje + "," + MaestraInfo.ISHImporte + "," + MaestraInfo.Iva + ",'" + SqlText(MaestraInfo.VersionCFDI) + "','" + SqlText(MaestraInfo.FormaDePago) + "','" + SqlText(MaestraInfo.MetodoDePago) + "','" + SqlText(MaestraInfo.LugarExpedicion) + "',");
                     sb.Append("@BookId,'" + DateTime.Now.ToString("yyyy-MM-dd H:mm:ss") + "','" + GLOBAL.gUsuario.Iniciales + "',0,0,@IdMaestra");
                     sb.AppendLine(")");
                     sb.AppendLine("update dbconf_bloq set fol_act = fol_act + 1 where cve_bloq = @BookId");
