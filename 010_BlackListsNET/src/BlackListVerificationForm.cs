@@ -761,7 +761,13 @@ public sealed class BlackListVerificationForm : eBookGeneralRibbonForm
         if (MessageBox.Show(LocalizedText.a(966353386), LocalizedText.a(966353318), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
         {
             SettingsForm settingsForm = new SettingsForm();
-            settingsForm.ShowDialog();
+            // Closing the settings dialog without accepting it sends nothing.
+            if (settingsForm.ShowDialog() != DialogResult.OK)
+            {
+                settingsForm.Dispose();
+                bEnableEvents = true;
+                return;
+            }
             string email = settingsForm.emailEdit.Text;
             string confirmation = settingsForm.confirmEdit.Text;
             settingsForm.Dispose();

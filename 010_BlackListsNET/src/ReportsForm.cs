@@ -311,7 +311,13 @@ public sealed partial class ReportsForm : eBookGeneralRibbonForm
                                  MessageBoxIcon.Question) == DialogResult.Yes)
             {
                 SettingsForm pform = new SettingsForm();
-                pform.ShowDialog();
+                // Closing the settings dialog without accepting it sends nothing.
+                if (pform.ShowDialog() != DialogResult.OK)
+                {
+                    pform.Dispose();
+                    this.bEnableEvents = true;
+                    return;
+                }
 
                 string mailTo = pform.emailEdit.Text;
                 string pathAttachment = pform.confirmEdit.Text;

@@ -59,12 +59,13 @@ public sealed class SettingsForm : eBookGeneralRibbonForm
     private void RecoverButton_Click(object sender, EventArgs e)
     {
         // A blank e-mail keeps the dialog open. Text made only of spaces passes this check, and
-        // the dialog closes.
+        // the dialog closes, answering OK; closed any other way it answers Cancel.
         if (string.IsNullOrEmpty(emailEdit.Text))
         {
             MessageBox.Show("Debe de llenar el campo E-mail antes de recuperar su información.", "Recuperar información", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             return;
         }
+        DialogResult = DialogResult.OK;
         Close();
     }
 
