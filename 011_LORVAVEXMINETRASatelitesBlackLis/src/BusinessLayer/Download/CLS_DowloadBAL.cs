@@ -192,7 +192,7 @@ namespace LORVAVEX.MINETRA.Satelites.BlackListsNET.Core.BusinessLayer.Download
                             }
                             else
                             {
-                                objDataLayer.ImportarCSVLN(_dirDescargaCSV + "Structure69.csv", _connectionString + file, TableName);
+                                objDataLayer.ImportarCSVLN(_dirDescargaCSV + "Structure69.csv", file, TableName);
                             }
                         }
                     }
