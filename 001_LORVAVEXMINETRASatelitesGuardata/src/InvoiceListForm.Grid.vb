@@ -26,6 +26,7 @@ Partial Public NotInheritable Class InvoiceListForm
             AADBGridView.DataSource = Nothing
             If _maestraInfos IsNot Nothing AndAlso _maestraInfos.Count > 0 AndAlso AADBGridView.SelectedRowsIndexes IsNot Nothing AndAlso AADBGridView.SelectedRowsIndexes.Count > 0 Then
                 Cursor = Cursors.WaitCursor
+                Dim seleccion As New List(Of Integer)(AADBGridView.SelectedRowsIndexes)
                 AADBGridView.ClearSelection()
                 If AADBGridView.SelectedRowsIndexes.Count = 0 Then
                     btnCancelarCFDI.Enabled = False
@@ -35,7 +36,7 @@ Partial Public NotInheritable Class InvoiceListForm
                 Dim simboloDeMonedaDeCFDI As String = String.Empty
                 Dim origen As String = String.Empty
                 Dim classGmaestra As CLS_gMaestraInfo
-                For Each indexRow As Integer In AADBGridView.SelectedRowsIndexes
+                For Each indexRow As Integer In seleccion
                     Dim fila As Integer = indexRow
                     ' Every entry whose ID equals the selected row's ID cell is taken, so entries
                     ' with duplicate IDs are all added.

@@ -206,7 +206,7 @@ Partial Public NotInheritable Class InvoiceListForm
 							' unprocessed and the summary unshown.
 							Dim blTotal As Decimal = CDec(dsEstatus.Tables(0).Rows(0)(StringLookup.GetString(1663666744)).ToString)
 
-							Dim _estatus As String = String.Empty
+							Dim _estatus As String = _comprobanteDA.EstatusAnteSAT(_gMaestraInfo.RFCEmisor, _gMaestraInfo.RFCReceptor, blTotal, _gMaestraInfo.uuid)
 
 							If _estatus = StringLookup.GetString(1663666740) Or _estatus = StringLookup.GetString(1663666722) Then
 								_isValid = True

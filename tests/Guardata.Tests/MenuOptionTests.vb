@@ -248,6 +248,31 @@ Public Class MenuOptionTests
                     End Sub)
     End Sub
 
+    ''' <summary>GIM's window on a project (its code), its Search on a folder of one document (the other folder empty): when the Search returns, the document's row is in the window's list, added on the window's own thread.</summary>
+    <Fact>
+    Public Sub The_multi_company_import_search_fills_its_list_on_the_windows_thread()
+        LORVAVEX.EVRERA.GLOBAL.CONFIG.ProjectCode = "1"
+        InNewFolder(Sub(Folder)
+                        File.WriteAllText(Path.Combine(Folder, "R1.xml"), "<?xml version=""1.0"" encoding=""UTF-8""?>" &
+                            "<retenciones:Retenciones xmlns:retenciones=""http://www.sat.gob.mx/esquemas/retencionpago/1"" Version=""1.0"" FolioInt=""R-1"" FechaExp=""2018-03-01T10:00:00"">" &
+                            "<retenciones:Emisor RFCEmisor=""AAA010101AAA"" NomDenRazSocE=""Empresa de pruebas""/><retenciones:Receptor><retenciones:Nacional RFCRecep=""XAXX010101000""/></retenciones:Receptor>" &
+                            "<retenciones:Periodo MesIni=""1"" MesFin=""1"" Ejerc=""2018""/><retenciones:Totales montoTotOperacion=""100"" montoTotGrav=""100"" montoTotExent=""0"" montoTotRet=""10""/></retenciones:Retenciones>")
+                        Dim Empty As String = Directory.CreateDirectory(Path.Combine(Folder, "Recibos")).FullName
+                        Dim Threads As New Collections.Concurrent.ConcurrentQueue(Of Integer), Listed As Integer
+                        Using Import As New Forms.ComprobanteImportForm2(), Closer As New DialogCloser()
+                            Import.Show()
+                            Fill(Import, New Dictionary(Of String, String) From {{"ImportXmlPathButtonEdit", Folder}, {"ImportXMLRecibidasEdit", ""}, {"ImportXMLRecibosEdit", Empty}})
+                            Dim List As DataTable = CType(Import.Controls.Find("ValidatedFilesGridControl", True).Single(), DevExpress.XtraGrid.GridControl).DataSource
+                            AddHandler List.RowChanged, Sub(s, e) Threads.Enqueue(Threading.Thread.CurrentThread.ManagedThreadId)
+                            GetType(Forms.ComprobanteImportForm2).GetMethod("SearchBarButtonItem_ItemClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Import, {Nothing, Nothing})
+                            Listed = List.Rows.Count
+                            Assert.Empty(Closer.Texts)
+                        End Using
+                        Assert.Equal(1, Listed)
+                        Assert.All(Threads, Sub(Id) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, Id))
+                    End Sub)
+    End Sub
+
     ''' <summary>Runs Job with a new folder as the working directory, where these windows keep their settings files; the working directory before is set back and the folder removed.</summary>
     Private Shared Sub InNewFolder(ByVal Job As Action(Of String))
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "guardata-" & Guid.NewGuid().ToString("N"))

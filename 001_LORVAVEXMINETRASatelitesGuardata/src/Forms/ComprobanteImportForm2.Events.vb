@@ -61,16 +61,11 @@ Partial Public Class ComprobanteImportForm2
                             EndDate = DateTime.Parse(FfinTextEdit.EditValue)
                         End If
 
-                        Dim Thread = New Thread(Sub()
-
-                                                    ' RFC is empty here, so log lines from this path
-                                                    ' show a blank RFCEMPRESA.
-                                                    Me.GetDirectoryFiles_(Directory:=RootPath,
-                                                                          MoveXML:=True,
-                                                                          RFC:="")
-                                                End Sub)
-
-                        CallBack.RunMethod(Thread)
+                        ' RFC is empty here, so log lines from this path
+                        ' show a blank RFCEMPRESA.
+                        Me.GetDirectoryFiles_(Directory:=RootPath,
+                                              MoveXML:=True,
+                                              RFC:="")
 
                     End If
                 End If
@@ -118,24 +113,18 @@ Partial Public Class ComprobanteImportForm2
                     Dim SubPath As String = ImportXMLRecibidasEdit.Text
                     Dim PatternFilter As String = ImportXMLRecibosEdit.Text
 
-                    Dim Thread = New Thread(Sub()
+                    ' The second configured path is used only as the RFC
+                    ' text in the log for the first folder.
+                    Me.GetDirectoryFiles_(Directory:=SourcePath,
+                                          MoveXML:=False,
+                                          RFC:=SubPath)
 
-                                                ' The second configured path is used only as the RFC
-                                                ' text in the log for the first folder.
-                                                Me.GetDirectoryFiles_(Directory:=SourcePath,
-                                                                      MoveXML:=False,
-                                                                      RFC:=SubPath)
-
-                                                ' The third configured path is passed as both the
-                                                ' folder to scan and the RFC text written to the
-                                                ' log.
-                                                Me.GetDirectoryFiles_(Directory:=PatternFilter,
-                                                                      MoveXML:=False,
-                                                                      RFC:=PatternFilter)
-
-                                            End Sub)
-
-                    CallBack.RunMethod(Thread)
+                    ' The third configured path is passed as both the
+                    ' folder to scan and the RFC text written to the
+                    ' log.
+                    Me.GetDirectoryFiles_(Directory:=PatternFilter,
+                                          MoveXML:=False,
+                                          RFC:=PatternFilter)
 
                 End If
 
