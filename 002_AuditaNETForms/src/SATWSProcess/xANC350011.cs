@@ -121,11 +121,6 @@ namespace AuditaNET.Forms.SATWSProcess
             List<CLS_SolicitudInfo> Solicitudes = SolicitudesGridView.DataSource as List<CLS_SolicitudInfo>;
             for (int contSolicitudesInfo = 0; contSolicitudesInfo < Solicitudes.Count; contSolicitudesInfo++)
             {
-                Solicitudes[contSolicitudesInfo].DescEstatusAuditaNET = "Terminada";
-                Solicitudes[contSolicitudesInfo].EstatusAuditaNET = SolicitudSAT.Status.Terminada;
-                Solicitudes[contSolicitudesInfo].DescEstatusAuditaNET = Enum.GetName(typeof(SolicitudSAT.Status), (int)Solicitudes[contSolicitudesInfo].EstatusAuditaNET);
-                SATSolicitudBAL.Save(Solicitudes[contSolicitudesInfo]);
-
                 try
                 {
                     string TipoSolicitud = Solicitudes[contSolicitudesInfo].TipoSolicitud.ToString();
