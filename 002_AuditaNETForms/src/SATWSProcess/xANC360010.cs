@@ -402,12 +402,6 @@ namespace AuditaNET.Forms.SATWSProcess
 					paquetesDescargados++;
 					ChangeStatusProgress(rowHandle, paquetesDescargados * 100 / verificacion.Paquetes.Count, "En Proceso", "Descargando...");
 				}
-				foreach (CLS_DescargaInfo item in descargas)
-				{
-					rutasZip.Add(item.RutaZip);
-					descargaBAL.Save(item);
-					SaveDownloadOnServer(item, _SolicitudInfo);
-				}
 				ChangeStatusProgress(rowHandle, 100, "Completo", carpetaSolicitud);
 				NumeroPaquetes = descargas.Count;
 				if (RLocal)
