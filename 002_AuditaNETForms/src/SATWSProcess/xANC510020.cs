@@ -507,9 +507,9 @@ namespace AuditaNET.Forms.SATWSProcess
 
                                                 RecibidosBD = detail.Field<Int32>("RecibidosBD"),
 
-                                                SAT = resumen.Field<Int32>("BD"),
+                                                SAT = resumen.Field<Int32>("SAT"),
 
-                                                BD = resumen.Field<Int32>("SAT"),
+                                                BD = resumen.Field<Int32>("BD"),
 
                                                 Status = resumen.Field<string>("Msj")
                                             };
@@ -695,8 +695,8 @@ namespace AuditaNET.Forms.SATWSProcess
                 string[] months = new string[13] { "", "Enero", "Febrero", "Marzo", "Abril", "Mayo", "Junio", "Julio", "Agosto", "Septiembre", "Octubre", "Noviembre", "Diciembre" };
                 MescomboBoxEdit.Properties.Items.AddRange(months);
 
-                int mes = DateTime.Now.Month - MesAtras;
-                AniocomboBoxEdit.SelectedIndex = anio;
+                int mes = DateTime.Now.AddMonths(-MesAtras).Month;
+                AniocomboBoxEdit.SelectedIndex = DateTime.Now.AddMonths(-MesAtras).Year - 2014;
                 MescomboBoxEdit.SelectedIndex = mes;
                 if (this.CompanyInfo != null)
                 {
