@@ -436,7 +436,7 @@ namespace AuditaNET.Forms.Articulo69
                     {
                         // The first argument 99 is the same key that DeleteQRCode uses, so each QR
                         // insert is paired with its delete.
-                        qrCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, (decimal)gMaestraInfo.Total, (decimal)gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, info.SelloCFD, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
+                        qrCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, (decimal)info.Total, (decimal)gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, info.SelloCFD, info.ReceptorRFC, info.UUID, 2);
                     }
                     try
                     {
@@ -571,7 +571,7 @@ namespace AuditaNET.Forms.Articulo69
 
                             if (info != null)
                             {
-                                qrCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, (decimal)gMaestraInfo.Total, (decimal)gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, info.SelloCFD, gMaestraInfo.RFCReceptor, gMaestraInfo.uuid, 2);
+                                qrCodeBAL.BuildAndInsertQRCode(99, gMaestraInfo.ID, (decimal)info.Total, (decimal)gMaestraInfo.TipoDeCambio, gMaestraInfo.VersionCFDI, info.SelloCFD, info.ReceptorRFC, info.UUID, 2);
                             }
 
                             string FileNameExtension = string.Format("{0}_{1}.PDF", dr["RFC"].ToString(), dr["FolioSAT"].ToString());
