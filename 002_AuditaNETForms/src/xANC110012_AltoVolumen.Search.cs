@@ -535,6 +535,10 @@ namespace AuditaNET.Forms
             catch (Exception ex)
             {
                 bEnableEvents = true;
+                LoadingSplash?.Hide();
+                ctrL_GeneralAgrupacion1.pivot.Enabled = true;
+                NextsimpleButton.Enabled = true;
+                PrevsimpleButton.Enabled = true;
                 MessageBox.Show(ex.Message + Environment.NewLine + ex.StackTrace, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
