@@ -93,14 +93,14 @@ namespace AuditaNETCore.Tests
         {
             // a supplier's voucher of 5 March 2024 with ISR and IVA withheld and two transfer taxes, as the SAT import stores them
             SqlHelper.ExecuteNonQuery("INSERT INTO CONF_BLOQ (Name, Status, HeaderTableName) VALUES ('gMaestraSAT', 0, 'SatDia')", cs);
-            SqlHelper.ExecuteNonQuery("CREATE TABLE SatDia (NUM_DOC INT, AgrupacionIdSAT INT, AñoSAT INT, CanceladoSAT BIT, CanceladoContabilizadoSAT BIT, ClaveNominaSAT NVARCHAR(50), " +
+            SqlHelper.ExecuteNonQuery("CREATE TABLE SatDia (NUM_DOC INT, AgrupacionIdSAT INT, AnioSAT INT, CanceladoSAT BIT, CanceladoContabilizadoSAT BIT, ClaveNominaSAT NVARCHAR(50), " +
                 "FechaFacturacionSAT DATETIME, FechaGeneracionPolizaSAT DATETIME, FechaPagoSAT NVARCHAR(30), FechaTimbradoSAT DATETIME, FolioSAT NVARCHAR(20), IdPDFSAT INT, " +
                 "InformacionSAT NVARCHAR(50), IsValidSAT BIT, IvaSAT FLOAT, MesSAT NVARCHAR(20), MonedaSAT NVARCHAR(5), OrigenSAT NVARCHAR(50), PeriodicidadPagoSAT NVARCHAR(20), " +
                 "PolizaGeneradaSAT BIT, RazonSocialEmisorSAT NVARCHAR(100), RazonSocialReceptorSAT NVARCHAR(100), RFCEmisorSAT NVARCHAR(20), RFCReceptorSAT NVARCHAR(20), " +
-                "SerieSAT NVARCHAR(20), SubtotalSAT FLOAT, TipoComprobanteSAT NVARCHAR(5), TipoDeCambioSAT FLOAT, TipoNominaSAT NVARCHAR(5), TotalSAT FLOAT, uuidSAT NVARCHAR(50), " +
-                "AcuseCanceladoSAT NVARCHAR(50), DescuentoSAT FLOAT, ISHPorcentajeSAT FLOAT, ISHImporteSAT FLOAT, VersionCFDISAT NVARCHAR(5), FormaDePagoSAT NVARCHAR(5), " +
+                "SerieSAT NVARCHAR(20), SubtotalSAT FLOAT, TipoComprobanteSAT NVARCHAR(5), TipoCambioSAT FLOAT, TipoNominaSAT NVARCHAR(5), TotalSAT FLOAT, uuidSAT NVARCHAR(50), " +
+                "AcuseCanceladoSAT NVARCHAR(50), DescuentoSAT FLOAT, ISHPorcentajeSAT FLOAT, ISHImporteSAT FLOAT, VersionSAT NVARCHAR(5), FormaDePagoSAT NVARCHAR(5), " +
                 "MetodoDePagoSAT NVARCHAR(5), MontoPagoSAT FLOAT, SucursalSAT NVARCHAR(20))", cs);
-            SqlHelper.ExecuteNonQuery("INSERT INTO SatDia (NUM_DOC, AñoSAT, CanceladoSAT, FechaFacturacionSAT, FolioSAT, IvaSAT, MesSAT, OrigenSAT, RFCEmisorSAT, RFCReceptorSAT, SerieSAT, " +
+            SqlHelper.ExecuteNonQuery("INSERT INTO SatDia (NUM_DOC, AnioSAT, CanceladoSAT, FechaFacturacionSAT, FolioSAT, IvaSAT, MesSAT, OrigenSAT, RFCEmisorSAT, RFCReceptorSAT, SerieSAT, " +
                 "SubtotalSAT, TipoComprobanteSAT, TotalSAT, uuidSAT) VALUES (5, 2024, 0, '2024-03-05 10:00', '5', 24, 'Marzo', 'Proveedores', 'AAA010101AAA', 'XAXX010101000', 'A', 150, 'I', 153.33, 'U-5')", cs);
             SqlHelper.ExecuteNonQuery("CREATE TABLE Aud_ImpuestosRetenciones (IdComprobante INT, impuesto NVARCHAR(10), importe FLOAT)", cs);
             SqlHelper.ExecuteNonQuery("CREATE TABLE Aud_ImpuestosTraslados (IdComprobante INT, impuesto NVARCHAR(10), importe FLOAT)", cs);

@@ -160,6 +160,15 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.BusinessLayer
             return m_gMaestraSATDAL.GetEntityObjectsbyMesAñoExportExcelDaybyDay(Mes, Anio, IncludeXML, FieldName, Origen, specificDay, TipoComprobante, RFCEmisorP, RFCReceptorC);
         }
 
+        /// <summary>
+        /// One record of the SAT master by its document number (NUM_DOC), through the SAT book's data
+        /// class; the inherited method reads Guardata's master book.
+        /// </summary>
+        public override Facturak.Entity.CLS_gMaestraInfo GetEntityObjects(int Id)
+        {
+            return m_gMaestraSATDAL.GetEntityObjects(Id);
+        }
+
         public new Facturak.Entity.CLS_gMaestraInfo GetEntityObjectByUUID(string UUID, string conn)
         {
             return m_gMaestraSATDAL.GetEntityObjectsByUUID(UUID, conn);

@@ -163,6 +163,32 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.DataLayer
 
         }
 
+        /// <summary>
+        /// Loads one record by NUM_DOC from the table GetHeaderTableName resolves for BookName, under
+        /// the SAT book's field names. Returns null when the name is empty or no row matches.
+        /// </summary>
+        public override CLS_gMaestraInfo GetEntityObjects(int Id)
+        {
+            try
+            {
+                CLS_MAESTRA headerof = new CLS_MAESTRA { ConnectionString = this.ConnectionString };
+                this.HeaderTableName = headerof.GetHeaderTableName(this.BookName);
+                if (!string.IsNullOrEmpty(this.HeaderTableName))
+                {
+                    // Id is an int, so formatting it directly into the SQL cannot inject text.
+                    string SQL = string.Format("SELECT * FROM {0} WHERE (NUM_DOC > 0) AND (NUM_DOC = {1}) ", this.HeaderTableName, Id);
+                    DataTable dt = SqlHelper.ExecuteDatatable(SQL, this.ConnectionString, 0);
+                    if (dt != null && dt.Rows.Count > 0)
+                        return base.GetEntityObjects(dt.Rows[0], this.FieldName);
+                }
+            }
+            catch (Exception ex)
+            {
+                throw new Exception(ex.Message);
+            }
+            return null;
+        }
+
         private static string ValidarFecha(string Fecha, string NombreParametro)
         {
             DateTime Valor;

@@ -18,7 +18,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
         public override string AcuseCancelado { get { return "AcuseCanceladoSAT"; } }
         public override string Moneda { get { return "MonedaSAT"; } }
         public override string Informacion { get { return "InformacionSAT"; } }
-        public override string Año { get { return "AñoSAT"; } }
+        public override string Año { get { return "AnioSAT"; } }
         public override string Mes { get { return "MesSAT"; } }
         public override string AgrupacionId { get { return "AgrupacionIdSAT"; } }
         public override string TipoComprobante { get { return "TipoComprobanteSAT"; } }
@@ -37,7 +37,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
         public override string Total { get { return "TotalSAT"; } }
         public override string XML { get { return "XMLSAT"; } }
         public override string IdPDF { get { return "IdPDFSAT"; } }
-        public override string TipoDeCambio { get { return "TipoDeCambioSAT"; } }
+        public override string TipoDeCambio { get { return "TipoCambioSAT"; } }
         public override string ClaveNomina { get { return "ClaveNominaSAT"; } }
         public override string PolizaGenerada { get { return "PolizaGeneradaSAT"; } }
         public override string FechaGeneracionPoliza { get { return "FechaGeneracionPolizaSAT"; } }
@@ -45,7 +45,7 @@ namespace LORVAVEX.MINETRA.Satelites.AuditaNET.Core.EntityObjects
         public override string ISHPorcentaje { get { return "ISHPorcentajeSAT"; } }
         public override string ISHImporte { get { return "ISHImporteSAT"; } }
         public override string Sucursal { get { return "SucursalSAT"; } }
-        public override string VersionCFDI { get { return "VersionCFDISAT"; } }
+        public override string VersionCFDI { get { return "VersionSAT"; } }
         public override string Version { get { return "VersionSAT"; } }
         public override string FormaDePago { get { return "FormaDePagoSAT"; } }
         public override string MetodoDePago { get { return "MetodoDePagoSAT"; } }
