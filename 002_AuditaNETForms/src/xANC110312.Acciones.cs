@@ -41,12 +41,13 @@ namespace AuditaNET.Forms
 
                         if (System.Windows.Forms.MessageBox.Show("Confirma que desea mover los registros seleccionados a otro ejercicio?", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) == System.Windows.Forms.DialogResult.Yes)
                         {
-                            // The "as" cast can add null entries if a selected row is not a
-                            // CLS_gMaestraInfo, so the dialog has to cope with nulls in the list.
+                            // Each ticked row of the DataTable is loaded by its ID; a row with
+                            // none adds a null entry, so the dialog has to cope with nulls.
                             List<CLS_gMaestraInfo> gMaestraInfoList = new List<CLS_gMaestraInfo>();
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                gMaestraInfoList.Add(TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo);
+                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
+                                gMaestraInfoList.Add(CurrentSettings.m_gMaestraBAL.GetEntityObjects(id));
                             }
                             if (gMaestraInfoList.Count > 0)
                             {
@@ -111,9 +112,9 @@ namespace AuditaNET.Forms
                         {
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                // Rows that are not CLS_gMaestraInfo are skipped without a
-                                // message.
-                                CLS_gMaestraInfo gMaestraInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo;
+                                // Rows whose ID has no record are skipped without a message.
+                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
+                                CLS_gMaestraInfo gMaestraInfo = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
                                 if (gMaestraInfo != null)
                                 {
                                     // The flag, text and status date are set on the object before
@@ -271,7 +272,8 @@ namespace AuditaNET.Forms
                     // DoEvents lets the wait form repaint between the blocking status calls.
                     System.Windows.Forms.Application.DoEvents();
 
-                    CLS_gMaestraInfo info = TempGridCheckMarkSelection.GetSelectedRow(I) as CLS_gMaestraInfo;
+                    int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(I)).Row["ID"].ToString(), out int id);
+                    CLS_gMaestraInfo info = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
                     if (info != null)
                     {
                         // This counts the local flag before any update, so it reflects the state
@@ -401,7 +403,8 @@ namespace AuditaNET.Forms
                         List<string> lsIds = new List<string>();
                         for (int I = 0; I < TempGridCheckMarkSelection.SelectedCount; I++)
                         {
-                            CLS_gMaestraInfo info = TempGridCheckMarkSelection.GetSelectedRow(I) as CLS_gMaestraInfo;
+                            int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(I)).Row["ID"].ToString(), out int id);
+                            CLS_gMaestraInfo info = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
                             if (info != null)
                             {
                                 lsIds.Add(info.ID.ToString());
@@ -468,8 +471,9 @@ namespace AuditaNET.Forms
                     List<CLS_gMaestraInfo> gMaestraList = new List<CLS_gMaestraInfo>();
                     for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                     {
-                        // Null entries from the "as" cast are kept in the list.
-                        gMaestraList.Add(TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo);
+                        // Each ticked row is loaded by its ID; a row with none adds a null entry.
+                        int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
+                        gMaestraList.Add(CurrentSettings.m_gMaestraBAL.GetEntityObjects(id));
                     }
                     if (gMaestraList.Count > 0)
                     {
@@ -555,7 +559,8 @@ namespace AuditaNET.Forms
                             // through to refresh the grid.
                             if (SesionId > 0)
                             {
-                                CLS_gMaestraInfo gInfo = TempGridCheckMarkSelection.GetSelectedRow(0) as CLS_gMaestraInfo;
+                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0)).Row["ID"].ToString(), out int id);
+                                CLS_gMaestraInfo gInfo = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
                                 if (gInfo != null)
                                 {
                                     // The session variables ID, issuer tax ID, UUID and total are
@@ -675,7 +680,8 @@ namespace AuditaNET.Forms
                         using (xANV100010 xANV100010Form = new xANV100010())
                         {
 
-                            CLS_gMaestraInfo info = TempGridCheckMarkSelection.GetSelectedRow(0) as CLS_gMaestraInfo;
+                            int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0)).Row["ID"].ToString(), out int id);
+                            CLS_gMaestraInfo info = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
 
                             if (!info.Cancelado)
                             {

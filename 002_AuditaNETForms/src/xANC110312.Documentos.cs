@@ -190,9 +190,11 @@ namespace AuditaNET.Forms
                     if (TempGridCheckMarkSelection == null) { throw new Exception("Debe seleccionar al menos un comprobante"); }
                     if (TempGridCheckMarkSelection.SelectedCount == 0) { throw new Exception("Debe seleccionar al menos un comprobante"); }
                     if (TempGridCheckMarkSelection.SelectedCount != 1) { throw new Exception("Solamente se puede seleccionar un comprobante"); }
-                    // The selected row must itself be a CLS_gMaestraInfo; any other row type
-                    // yields null and is reported as a missing comprobante.
-                    var Maestra = TempGridCheckMarkSelection.GetSelectedRow(0) as CLS_gMaestraInfo;
+                    // The selected row's record is loaded by its ID; a row with none (the
+                    // search's "not found" rows) yields null and is reported as a missing
+                    // comprobante.
+                    int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0)).Row["ID"].ToString(), out int id);
+                    var Maestra = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
                     if (Maestra == null) { throw new Exception("El comprobante no existe"); }
                     if (Maestra.IdPDF > 0)
                     {

@@ -864,10 +864,11 @@ namespace AuditaNET.Forms
                             List<CLS_gMaestraInfo> gMaestraInfoList = new List<CLS_gMaestraInfo>();
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                // Any selected row that is not a CLS_gMaestraInfo is added as
-                                // null. The grid is bound to a DataTable, so the dialog may
-                                // receive null entries.
-                                gMaestraInfoList.Add(TempGridCheckMarkSelection.GetSelectedRow(i) as CLS_gMaestraInfo);
+                                // The grid is bound to a DataTable, so each ticked row's record
+                                // is loaded by its ID; a row with none (the search's "not found"
+                                // rows) is added as null.
+                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
+                                gMaestraInfoList.Add(CurrentSettings.m_gMaestraBAL.GetEntityObjects(id));
                             }
 
                             if (gMaestraInfoList.Count > 0)

@@ -38,7 +38,8 @@ namespace AuditaNET.Forms
                         {
                             for (int i = 0, loopTo = TempGridCheckMarkSelection.SelectedCount - 1; i <= loopTo; i++)
                             {
-                                var objGuardataInfo = TempGridCheckMarkSelection.GetSelectedRow(i) as LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gMaestraInfo;
+                                int.TryParse(((System.Data.DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
+                                var objGuardataInfo = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
                                 if (objGuardataInfo != null)
                                 {
                                     try
