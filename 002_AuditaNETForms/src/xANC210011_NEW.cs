@@ -1750,6 +1750,12 @@ namespace AuditaNET.Forms
                                 }
                                 else if (this.Comprobantes.Rows.Count % this.batchLengh == 0)
                                 {
+                                    // No rows remain after the last full batch: an empty table
+                                    // with the same columns imports and marks the day, as the
+                                    // remainder branch below does.
+                                    this.isBatched = false;
+                                    this.downloadComprobantes(this.Comprobantes.Clone());
+                                    this.downloadFlag = false;
                                     if (this.currentDay < this.selectedDays)
                                     {
                                         this.PASO = "BUSCAR";
