@@ -1176,6 +1176,7 @@ namespace AuditaNET.Forms
                             if (string.IsNullOrEmpty(correoF))
                             {
                                 Close();
+                                return;
                             }
                         }
                         Cursor = Cursors.WaitCursor;
