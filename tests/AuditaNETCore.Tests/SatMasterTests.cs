@@ -143,9 +143,9 @@ namespace AuditaNETCore.Tests
         {
             // the master and the voucher header of a payroll receipt imported before, which the save updates
             const string master = "FechaTimbradoSAT FolioSAT OrigenSAT IdPDFSAT RazonSocialEmisorSAT RazonSocialReceptorSAT RFCEmisorSAT RFCReceptorSAT SerieSAT " +
-                "SubtotalSAT TotalSAT TipoComprobanteSAT AgrupacionIdSAT AñoSAT MesSAT CanceladoSAT MonedaSAT TipoDeCambioSAT InformacionSAT IsValidSAT ClaveNominaSAT " +
+                "SubtotalSAT TotalSAT TipoComprobanteSAT AgrupacionIdSAT AnioSAT MesSAT CanceladoSAT MonedaSAT TipoCambioSAT InformacionSAT IsValidSAT ClaveNominaSAT " +
                 "TipoNominaSAT PeriodicidadPagoSAT FechaPagoSAT FechaFacturacionSAT CanceladoContabilizadoSAT AcuseCanceladoSAT IvaSAT uuidSAT DescuentoSAT ISHPorcentajeSAT " +
-                "ISHImporteSAT VersionCFDISAT FormaDePagoSAT MetodoDePagoSAT LugarExpedicionSAT XMLSAT FHA_CAMBIO ULTIMOUSR";
+                "ISHImporteSAT VersionSAT FormaDePagoSAT MetodoDePagoSAT LugarExpedicionSAT XMLSAT FHA_CAMBIO ULTIMOUSR";
             const string header = "CVE_ENC CVE_BLOQ FHA_CAMBIO ULTIMOUSR CantidadConLetraSAT CondicionesDePagoSAT DescuentoSAT EmisorCalleSAT EmisorCodigoPostalSAT " +
                 "EmisorColoniaSAT EmisorEstadoSAT EmisorMunicipioSAT EmisorNoExteriorSAT EmisorPaisSAT EmisorRazonSocialSAT EmisorRFCSAT FechaTimbradoSAT FolioSAT " +
                 "FormaDePagoSAT IdgMaestraSAT IvaSAT SATNoCertificadoSAT ReceptorCalleSAT ReceptorCodigoPostalSAT ReceptorColoniaSAT ReceptorEstadoSAT ReceptorMunicipioSAT " +
