@@ -46,8 +46,7 @@ namespace AuditaNET.Forms
                             List<CLS_gMaestraInfo> gMaestraInfoList = new List<CLS_gMaestraInfo>();
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
-                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
-                                gMaestraInfoList.Add(CurrentSettings.m_gMaestraBAL.GetEntityObjects(id));
+                                gMaestraInfoList.Add(GetSelectedRecord(i));
                             }
                             if (gMaestraInfoList.Count > 0)
                             {
@@ -113,8 +112,7 @@ namespace AuditaNET.Forms
                             for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                             {
                                 // Rows whose ID has no record are skipped without a message.
-                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
-                                CLS_gMaestraInfo gMaestraInfo = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+                                CLS_gMaestraInfo gMaestraInfo = GetSelectedRecord(i);
                                 if (gMaestraInfo != null)
                                 {
                                     // The flag, text and status date are set on the object before
@@ -272,8 +270,7 @@ namespace AuditaNET.Forms
                     // DoEvents lets the wait form repaint between the blocking status calls.
                     System.Windows.Forms.Application.DoEvents();
 
-                    int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(I)).Row["ID"].ToString(), out int id);
-                    CLS_gMaestraInfo info = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+                    CLS_gMaestraInfo info = GetSelectedRecord(I);
                     if (info != null)
                     {
                         // This counts the local flag before any update, so it reflects the state
@@ -403,8 +400,7 @@ namespace AuditaNET.Forms
                         List<string> lsIds = new List<string>();
                         for (int I = 0; I < TempGridCheckMarkSelection.SelectedCount; I++)
                         {
-                            int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(I)).Row["ID"].ToString(), out int id);
-                            CLS_gMaestraInfo info = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+                            CLS_gMaestraInfo info = GetSelectedRecord(I);
                             if (info != null)
                             {
                                 lsIds.Add(info.ID.ToString());
@@ -472,8 +468,7 @@ namespace AuditaNET.Forms
                     for (int i = 0; i < TempGridCheckMarkSelection.SelectedCount; i++)
                     {
                         // Each ticked row is loaded by its ID; a row with none adds a null entry.
-                        int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
-                        gMaestraList.Add(CurrentSettings.m_gMaestraBAL.GetEntityObjects(id));
+                        gMaestraList.Add(GetSelectedRecord(i));
                     }
                     if (gMaestraList.Count > 0)
                     {
@@ -559,8 +554,7 @@ namespace AuditaNET.Forms
                             // through to refresh the grid.
                             if (SesionId > 0)
                             {
-                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0)).Row["ID"].ToString(), out int id);
-                                CLS_gMaestraInfo gInfo = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+                                CLS_gMaestraInfo gInfo = GetSelectedRecord(0);
                                 if (gInfo != null)
                                 {
                                     // The session variables ID, issuer tax ID, UUID and total are
@@ -680,8 +674,7 @@ namespace AuditaNET.Forms
                         using (xANV100010 xANV100010Form = new xANV100010())
                         {
 
-                            int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0)).Row["ID"].ToString(), out int id);
-                            CLS_gMaestraInfo info = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+                            CLS_gMaestraInfo info = GetSelectedRecord(0);
 
                             if (!info.Cancelado)
                             {

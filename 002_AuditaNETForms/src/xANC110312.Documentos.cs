@@ -193,8 +193,7 @@ namespace AuditaNET.Forms
                     // The selected row's record is loaded by its ID; a row with none (the
                     // search's "not found" rows) yields null and is reported as a missing
                     // comprobante.
-                    int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(0)).Row["ID"].ToString(), out int id);
-                    var Maestra = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+                    var Maestra = GetSelectedRecord(0);
                     if (Maestra == null) { throw new Exception("El comprobante no existe"); }
                     if (Maestra.IdPDF > 0)
                     {

@@ -845,6 +845,14 @@ namespace AuditaNET.Forms
 
         #region AGRUPACION
 
+        // The grid is bound to a DataTable: the ticked row at index is loaded as its record by its
+        // ID; a row with none (the search's "not found" rows) gives null.
+        private CLS_gMaestraInfo GetSelectedRecord(int index)
+        {
+            int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(index)).Row["ID"].ToString(), out int id);
+            return CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+        }
+
         /// <summary>
         /// Sends the rows ticked in the grid to the grouping dialog and clears the ticks once the
         /// dialog closes. Nothing happens when no rows are ticked.
@@ -867,8 +875,7 @@ namespace AuditaNET.Forms
                                 // The grid is bound to a DataTable, so each ticked row's record
                                 // is loaded by its ID; a row with none (the search's "not found"
                                 // rows) is added as null.
-                                int.TryParse(((DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
-                                gMaestraInfoList.Add(CurrentSettings.m_gMaestraBAL.GetEntityObjects(id));
+                                gMaestraInfoList.Add(GetSelectedRecord(i));
                             }
 
                             if (gMaestraInfoList.Count > 0)

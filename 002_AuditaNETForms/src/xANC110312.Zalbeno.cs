@@ -38,8 +38,7 @@ namespace AuditaNET.Forms
                         {
                             for (int i = 0, loopTo = TempGridCheckMarkSelection.SelectedCount - 1; i <= loopTo; i++)
                             {
-                                int.TryParse(((System.Data.DataRowView)TempGridCheckMarkSelection.GetSelectedRow(i)).Row["ID"].ToString(), out int id);
-                                var objGuardataInfo = CurrentSettings.m_gMaestraBAL.GetEntityObjects(id);
+                                var objGuardataInfo = GetSelectedRecord(i);
                                 if (objGuardataInfo != null)
                                 {
                                     try
