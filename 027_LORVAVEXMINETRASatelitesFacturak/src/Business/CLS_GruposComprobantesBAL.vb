@@ -45,7 +45,8 @@ Public Class CLS_GruposComprobantesBAL
         Return Me.m_GruposComprobantesDAL.GetEntityObjects()
     End Function
     Public Function GetEntityObjects(ByVal Nombre As String) As CLS_GruposComprobantesInfo
-        Return Me.m_GruposComprobantesDAL.GetEntityObjects()(Nombre)
+        Dim Grupo As CLS_GruposNombresInfo = New CLS_GruposNombresBAL().GetEntityObjects()?.Find(Function(g) g.Nombre = Nombre)
+        Return If(Grupo Is Nothing, Nothing, Me.m_GruposComprobantesDAL.GetEntityObjects()?.Find(Function(g) g.GruposNombreId = Grupo.Id))
     End Function
     ''' <summary>
     ''' Mes is the month as text. Rows store the Spanish name produced by GetNombreMes.
