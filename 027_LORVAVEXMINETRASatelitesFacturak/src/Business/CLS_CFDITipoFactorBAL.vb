@@ -38,10 +38,9 @@ Namespace Business
 				mCatalogoOffLine = mDAL.GetCatalogo()
 			End If
 
-			' Unlike the other catalogs, the key goes into the filter without quotes, so it must
-			' be text the filter can read as a literal value. Only rows whose help type is
-			' TipoFactor count.
-			Dim res As DataRow() = mCatalogoOffLine.Select(String.Format("CFDITA_ClaveTipoAyuda = {0} AND CFDITA_TipoAyuda = '{1}'", ClaveTipoFactor, CFDITipoAyuda_2022.TipoFactor), String.Empty, DataViewRowState.CurrentRows)
+			' The key is matched as quoted text, as in the other catalogs. Only rows whose help
+			' type is TipoFactor count.
+			Dim res As DataRow() = mCatalogoOffLine.Select(String.Format("CFDITA_ClaveTipoAyuda = '{0}' AND CFDITA_TipoAyuda = '{1}'", ClaveTipoFactor, CFDITipoAyuda_2022.TipoFactor), String.Empty, DataViewRowState.CurrentRows)
 			Return res IsNot Nothing AndAlso res.Length > 0
 		End Function
 
