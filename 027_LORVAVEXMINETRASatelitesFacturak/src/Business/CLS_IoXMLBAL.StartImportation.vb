@@ -134,29 +134,28 @@ Partial Public Class CLS_IoXMLBAL
             ds.ReadXml(documentReader)
 
             Dim tablaguardata As DataTable = New DataTable()
-            ' Expects the first inferred table to hold a UUID column in its first row. Otherwise
-            ' this throws.
-            Dim foliofiscalguardata As Decimal = CDec(ds.Tables(0).Rows(0)("UUID").ToString())
+            ' The UUID is read as text from the stamp's table, as the 3.3 import reads it.
+            Dim foliofiscalguardata As String = ds.Tables(p.a(917050697)).Rows(0)(p.a(917077756)).ToString()
 
 
             Dim comprobante As BusinessLayer.CLS_ComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL()
             Dim gMaestraBAL2 As CLS_gMaestraBAL = New CLS_gMaestraBAL()
 
             'Validamos que este el comprobante en SAT para su recuperacion
-            Dim estatusCancelacion As String = comprobante.EstatusAnteSAT(CStr(GuardataObject.PACSerie), CStr(GuardataObject.PACFolio), Convert.ToDouble(foliofiscalguardata), CStr(GuardataObject.Emisor_RFC))
+            Dim estatusCancelacion As String = comprobante.EstatusAnteSAT(CStr(GuardataObject.RFCEmisor), CStr(GuardataObject.RFCReceptor), Convert.ToDouble(GuardataObject.Total), foliofiscalguardata)
 
-            ' Only these two exact, case-sensitive answers lead to an update. "No Controlado"
-            ' keeps the invoice active with an observation, and "Cancelable" marks it cancelled
-            ' with Estatus "C". Any other answer counts as not found and nothing is written.
-            If estatusCancelacion = "No Controlado" Or estatusCancelacion = "Cancelable" Then
+            ' Only these two states, which EstatusAnteSAT gives in upper case, lead to an update.
+            ' "VIGENTE" keeps the invoice active with an observation, and "CANCELADO" marks it
+            ' cancelled with Estatus "C". Any other answer counts as not found and nothing is written.
+            If estatusCancelacion = "VIGENTE" Or estatusCancelacion = "CANCELADO" Then
                 ProyeccionBool = True
 
-                If estatusCancelacion = "No Controlado" Then
+                If estatusCancelacion = "VIGENTE" Then
 
                     EsEmitido = True
                 End If
 
-                If estatusCancelacion = "Cancelable" Then
+                If estatusCancelacion = "CANCELADO" Then
 
                     EsEmitido = False
                 End If
