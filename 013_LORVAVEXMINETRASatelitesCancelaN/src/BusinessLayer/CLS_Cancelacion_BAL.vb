@@ -757,7 +757,7 @@ Partial Public Class CLS_Cancelacion_BAL
                     End Try
                 Next
                 CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.RespondiendoSolicitudes, .MssgGral = Literales.Se_respondieron_todas_las_solicitudes, .MssgDet = Literales.Iniciando_envio_de_notificaciones})
-                _Cancelaciones_BAL.NotificarRespuestaMultipleAProveedorPlantilla(SolicitudesAProcesar, AceptacionSolicitudes)
+                If SolicitudesAProcesar.Count > 0 Then _Cancelaciones_BAL.NotificarRespuestaMultipleAProveedorPlantilla(SolicitudesAProcesar, AceptacionSolicitudes)
                 SolicitudesAProcesar = New List(Of CLS_FacturasCancelacion_Info)
             Next
             CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = Literales.FinDeProcesoDeReponderCancelaciones, .MssgGral = Literales.Fin_del_proceso_de_cancelaciones})
