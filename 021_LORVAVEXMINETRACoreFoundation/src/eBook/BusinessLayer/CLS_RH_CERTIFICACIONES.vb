@@ -225,7 +225,7 @@ Public Class CLS_RH_CERTIFICACIONES
                 .Coord_Y = 5
                 .Description = "Folio_FK"
                 .FieldName = "Folio_FK"
-                .FieldType = "Fecha"
+                .FieldType = "Numérica"
                 .isMandatory = False
                 .Length = 250
                 ' Folio_FK and FechaReg are the only fields with a non-empty Letter. Every other
