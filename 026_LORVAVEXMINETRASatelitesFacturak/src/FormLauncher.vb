@@ -322,11 +322,11 @@ Partial Module FormLauncher
 
         Using frm As New SimpleDateSelection() With {.SelectedDate = dt_LastClosed}
 
-            ' Modal, so the stored date is read only after the user has finished choosing.
-            frm.ShowDialog()
+            ' Modal, so the stored date is read only after the user has finished choosing. A
+            ' cancelled dialog opens no cash close.
+            If frm.ShowDialog() <> DialogResult.OK Then Return
 
-            ' The selected date is read back after the dialog closes, whichever way the user
-            ' closed it.
+            ' The selected date is read back once the user has accepted it.
             dt_LastClosed = frm.SelectedDate
 
         End Using

@@ -10,8 +10,8 @@ Public NotInheritable Class HashForm
             Dim DIA2 As Integer = 1
             Dim NUME As Integer = 1000
 
-            ' {0} takes the empty string, so resultado reads 3359620101.
-            Dim resultado As String = String.Format("{0}{1}{2}{3}", "", DIA.ToString, MES.ToString, DIA2.ToString, NUME.ToString)
+            ' {0} takes the empty string, so resultado reads 33596201011000.
+            Dim resultado As String = String.Format("{0}{1}{2}{3}{4}", "", DIA.ToString, MES.ToString, DIA2.ToString, NUME.ToString)
 
             SetInputBox.Text = resultado
             SetHexBox.Text = Me.ReverseString(resultado)
