@@ -284,8 +284,9 @@ Namespace BusinessLayer.Interfaces
                                 Dim Bytes = FileFieldAttachmentBAL.GetFileData(m_ComprobanteInfo.OperationBookId, "FACTURAS RECIBIDAS", m_ComprobanteInfo.OperationId, "PDF")
                                 If Not Bytes Is Nothing Then
                                     CLS_FileAccess.WriteFile(directorio, Bytes)
+                                    retVal = True
                                 End If
-                                Exit Function
+                                Return retVal
                             End If
                         End If
 
