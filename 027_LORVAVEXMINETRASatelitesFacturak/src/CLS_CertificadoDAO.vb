@@ -300,7 +300,7 @@ Partial Public Class CLS_CertificadoDAO
 
             KeyFild = "CERTIFICATEFILE"
 
-            Dim DT = SqlHelper.ExecuteDatatable(String.Format("Select CERTIFICATEFILE FROM {0} Where ID='{1}'", "CERTIFICATEFILE", tableName, CertificadoInfo.Id), ConnectionString)
+            Dim DT = SqlHelper.ExecuteDatatable(String.Format("Select {0} FROM {1} Where ID={2}", "CERTIFICATEFILE", tableName, CertificadoInfo.Id), ConnectionString)
             ' Nothing is returned when the row is absent or the column is NULL.
             If (DT.Rows.Count > 0) Then
                 If (Not IsDBNull(DT.Rows(0)(KeyFild))) Then
