@@ -226,7 +226,7 @@ Public Class CLS_ClienteInfo
     ''' </summary>
     Public Class FieldName
         Public Const Id As String = "num_doc"
-        Public Const Clave As String = "num_doc"
+        Public Const Clave As String = "Clave"
         Public Const Rfc As String = "RFC"
         Public Const NombreComercial As String = "nombrecomercial"
         Public Const RazonSocial As String = "razonsocial"
