@@ -643,7 +643,7 @@ Namespace Business
                 .FilterPrompt = FilterPrompts.Año
                 .FieldType = FieldType.Texto
                 .CompareOperator = eFilterOperator.Equal
-                .HelpId = Country.GetOrCreateHelp()
+                .HelpId = CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_AniosBAL.GetHelp_Anios()
                 .Obligatorio = True
             End With
             Filters.Add(aFilterReport)
@@ -654,7 +654,7 @@ Namespace Business
                 .FilterPrompt = FilterPrompts.Mes
                 .FieldType = FieldType.Texto
                 .CompareOperator = eFilterOperator.Equal
-                .HelpId = State.GetOrCreateHelp()
+                .HelpId = CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_MesesBAL.GetHelp_Meses()
                 .Obligatorio = True
             End With
             Filters.Add(aFilterReport)
