@@ -673,23 +673,6 @@ Partial Public Class CLS_ReciboBAL
             Item = New CLS_Template_Fields
             With Item
                 .Coord_X = 300
-                .Coord_Y = 125
-                .Description = "cantidad_4"
-                .FieldName = "cantidad_4"
-                .FieldType = "TEXT"
-                .Hide = False
-                .Length = 70
-                .Letter = String.Empty
-                .Read_Only = False
-                .SectionType = "E"
-                .TabIndex = 38
-                .Width = 112
-            End With
-            List.Add(Item)
-
-            Item = New CLS_Template_Fields
-            With Item
-                .Coord_X = 300
                 .Coord_Y = 105
                 .Description = "valor_4"
                 .FieldName = "valor_4"
