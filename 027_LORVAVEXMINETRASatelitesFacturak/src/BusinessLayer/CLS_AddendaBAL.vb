@@ -265,10 +265,10 @@ Public Class CLS_AddendaBAL
             AddendaInfo.Addenda = strXml.ToString()
 
             ' Reads the eFact_Addendas table, which exists only when AddendaBookId > 0 and an
-            ' addenda document was found; without it this line throws. For the RFC compared here,
-            ' the receptor's Formato_Factura decides which NODO_ADDENDA_ tokens are blanked out of
-            ' the text. This also needs the Receptor table with at least one row.
-            If ds.Tables("eFact_Addendas").Rows(0).Item("RFC").ToString().ToUpper() = "IUSA780429JN0" Then
+            ' addenda document was found; without it the text is left as filled. For the RFC
+            ' compared here, the receptor's Formato_Factura decides which NODO_ADDENDA_ tokens are
+            ' blanked out of the text. This also needs the Receptor table with at least one row.
+            If ds.Tables.Contains("eFact_Addendas") AndAlso ds.Tables("eFact_Addendas").Rows(0).Item("RFC").ToString().ToUpper() = "IUSA780429JN0" Then
 
                 Dim FormatosAddenda As New List(Of String) From {"FORMATO_01", "FORMATO_02", "FORMATO_03", "FORMATO_04", "FORMATO_05", "FORMATO_06", "FORMATO_07", "FORMATO_08"}
 
