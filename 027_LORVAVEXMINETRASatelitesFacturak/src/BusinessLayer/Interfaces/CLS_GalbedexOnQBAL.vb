@@ -695,7 +695,7 @@ Public Class CLS_GalbedexOnQBAL
                                                     .ProgramSectionName = CLS_Common_Values.DatabaseConnection_String
                         })
 
-            If Not entities Is Nothing AndAlso entities.Count > 0 Then
+            If Not entities Is Nothing AndAlso entities.Count > 1 Then
                 ' Tables(2) is the full source table and is saved with the system connection.
                 ' Tables(0), the Directo rows, goes to the first configured connection, and
                 ' Tables(1), the Indirecto rows, goes to the second.
@@ -706,8 +706,8 @@ Public Class CLS_GalbedexOnQBAL
                 SavePrefactura(dtInDirect, FileName, DatabaseConnection.GetConnectionString(entities(0)))
 
                 Dim dtPlusInformation As DataTable = dsArchivoCSV.Tables(1)
-                ' entities(1) is read here, so this path expects at least two connection entries
-                ' for this program and section name.
+                ' entities(1) is read here, so the guard above asks for at least two connection
+                ' entries for this program and section name.
                 SavePrefactura(dtPlusInformation, FileName, DatabaseConnection.GetConnectionString(entities(1)))
             Else
                 Throw New Exception("No Es posible obtener la configuración de conexion a la base de datos del facturador.")
