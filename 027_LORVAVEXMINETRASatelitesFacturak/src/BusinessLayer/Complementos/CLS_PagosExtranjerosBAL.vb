@@ -33,6 +33,7 @@ Public Class CLS_PagosExtranjerosBAL
                 ' Uses the same key as the third argument to CLS_BookStructure below.
                 .Description = EncryptedStrings.GetString(917179385)
                 .IsForModule = True
+                .ModuleName = ModuleInformation.Facturak
                 .Name = _BookName
             End With
             Dim _Template As CLS_Template = New CLS_Template
