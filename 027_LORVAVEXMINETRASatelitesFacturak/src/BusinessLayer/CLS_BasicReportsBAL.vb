@@ -133,11 +133,10 @@ Public Class CLS_BasicReportsBAL
         If objReport Is Nothing Then
             blnSave = True
         Else
-            ' The loaded report counts as changed when its StoredProcedure text differs from the
+            ' The loaded report counts as changed when its SQLStatement text differs from the
             ' new script. String.Compare is case-sensitive, so a change only in letter case also
-            ' takes the delete-and-recreate path. The comparison reads StoredProcedure, while the
-            ' script is written to SQLStatement below.
-            blnSave = String.Compare(objReport.StoredProcedure, SPScript) <> 0
+            ' takes the delete-and-recreate path. The script is written to SQLStatement below.
+            blnSave = String.Compare(objReport.SQLStatement, SPScript) <> 0
             reportID = objReport.Id
         End If
 
