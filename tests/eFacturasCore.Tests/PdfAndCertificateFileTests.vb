@@ -7,11 +7,11 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces
 ''' A received invoice's generic PDF taken from its stored attachment, and a certificate's file
 ''' read back from the certificates' book.
 ''' </summary>
-Public Class BusinessFindsETests
+Public Class PdfAndCertificateFileTests
     Implements IClassFixture(Of FacturakProject)
 
     Private ReadOnly Project As FacturakProject
-    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "efcfinds_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "efcpdf_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New(ByVal Project As FacturakProject)
         Me.Project = Project

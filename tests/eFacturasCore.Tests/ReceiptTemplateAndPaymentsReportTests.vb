@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 ''' <summary>
 ''' The payroll receipt book's template and the payments report of Guardata's reports, as the installer makes them.
 ''' </summary>
-Public Class BusinessFindsCTests
+Public Class ReceiptTemplateAndPaymentsReportTests
     Implements IClassFixture(Of FacturakProject)
 
     Public Sub New(ByVal Project As FacturakProject)

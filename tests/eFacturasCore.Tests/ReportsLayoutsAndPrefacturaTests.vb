@@ -6,7 +6,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 ''' Facturak's business classes on a new project: the basic reports run again, the foreign payments'
 ''' layout and the multi-company pre-invoice import.
 ''' </summary>
-Public Class BusinessFindsDTests
+Public Class ReportsLayoutsAndPrefacturaTests
     Implements IClassFixture(Of FacturakProject)
 
     Public Sub New(ByVal Project As FacturakProject)

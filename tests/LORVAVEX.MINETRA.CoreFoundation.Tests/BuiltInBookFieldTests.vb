@@ -1,7 +1,7 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 
 ''' <summary>The built-in books' fields as the engine checks what the user types into them.</summary>
-Public Class EnvironmentAndBookTests
+Public Class BuiltInBookFieldTests
 
     ''' <summary>The certification book's folio key takes a folio number, not a date.</summary>
     <Fact>
