@@ -39,18 +39,12 @@ Public Class ReportsLayoutsAndPrefacturaTests
             For Each Name As String In {"Directos", "Indirectos", "Archivo"}
                 Split.Tables.Add(Name)
             Next
-            ' A message box the save shows (an empty table: "No hay conceptos ...") is closed and counted.
-            Dim Shown As Integer = 0
-            Using Closer As New Windows.Forms.Timer With {.Interval = 100}
-                AddHandler Closer.Tick, Sub() Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(f) f.Modal).ToList().ForEach(Sub(f)
-                                                                                                                                                  Shown += 1
-                                                                                                                                                  f.Close()
-                                                                                                                                              End Sub)
-                Closer.Start()
+            ' A message box the save shows (an empty table: "No hay conceptos ...") is closed and kept.
+            Using Closer As New DialogCloser()
                 Dim Failure = Record.Exception(Sub() Call New Interfaces.CLS_GalbedexOnQBAL().SavePrefactura(Split, "prefactura.csv"))
                 Assert.Equal("No Es posible obtener la configuración de conexion a la base de datos del facturador.", Failure.Message)
+                Assert.Empty(Closer.Windows)
             End Using
-            Assert.Equal(0, Shown)
         Finally
             For Each Info In Connections.GetAll()
                 Connections.DeleteRecord(Info.Id)
